@@ -1,0 +1,33 @@
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.DAL.Framework
+Imports GALROREN.Common.Helpers
+Imports GALROREN.Common.Jobs.Models
+
+Namespace Global.GALROREN.Common.Jobs
+  ''' <summary>
+  ''' Runs the asset status history refresh procedure once and logs any information it returns.
+  ''' </summary>
+  Public Class AssetStatusHistory_Refresh : Inherits BaseJob
+    Public Sub New(ByVal jobExecution As JobExecution)
+      MyBase.New(jobExecution)
+    End Sub
+
+    Public Overrides Function Execute() As JobExecutionResult
+
+      Dim procResult As ProcResult
+      Dim gracePeriod As Integer?
+
+      AddInfo("EXEC usp_ProcessAssetStatusHistory_Refresh")
+
+      ' This fixed value is passed straight to the procedure. The job reads no parameter that
+      ' could change it.
+      gracePeriod = 900
+      procResult = DataLayer.AssetStatusHistory_Refresh.Execute(gracePeriod)
+      If Not procResult.Success Then Return AddErrorAndStop(procResult)
+      If procResult.HasInformation Then AddInfo(procResult.InformationString, True)
+
+      Return JobCompletionResult
+
+    End Function
+  End Class
+End Namespace

@@ -1,0 +1,158 @@
+Imports GALROREN.Common.DAL
+Imports System.IO
+Imports GALROREN.Common.DAL.Framework
+Imports GALROREN.Common.Helpers
+Imports GALROREN.Common.Helpers.CSVExportHelper
+Imports GALROREN.Common.Helpers.CSVExportHelper.Constant
+Imports GALROREN.Common.Helpers.CSVExportHelper.Model
+Imports GALROREN.Common.Jobs.Models
+Imports GALROREN.Common.Structures
+
+Namespace Global.GALROREN.Common.Jobs
+  ''' <summary>
+  ''' Emails each originator client a CSV of its confirmed foreign assets, then marks each listed
+  ''' sales order line as emailed to the originator client.
+  ''' </summary>
+  Public Class ForeignAssetOriginatorClientEmailer
+    Inherits BaseJob
+
+#Region " Constructors "
+
+    Public Sub New(ByVal jobExecution As GALROREN.Common.Helpers.JobsHelper.Models.JobExecution)
+      MyBase.New(jobExecution)
+    End Sub
+
+#End Region
+
+#Region " BaseJob "
+
+    ''' <summary>
+    ''' Any failure except a failed send ends the whole run, so originator clients after the failing
+    ''' one are not processed in this run.
+    ''' </summary>
+    Public Overrides Function Execute() As JobExecutionResult
+
+      ' The optional originator client ID parameter is passed unchanged to the summary query.
+      Dim originatorClientsCriteria As Integer? = Me.GetParameter(Of Integer?)(Silos.SalesOrderLine_ForeignAssetConfirmedSummaryList.Fields.ORIGINATORCLIENTID)
+      Dim originatorClientsCache As CacheItem = DataLayer.SalesOrderLine_ForeignAssetConfirmedSummaryList.Get(originatorClientsCriteria, True, True)
+      ' If the summary cannot be read, nothing is emailed and nothing is marked.
+      If Not originatorClientsCache.Success Then
+        Return Me.JobCompletionResult(originatorClientsCache)
+      End If
+
+      For Each originatorClientRow As DataRow In originatorClientsCache.Data.Rows
+        Me.AddInfo(String.Format("Emailing {0} ...", originatorClientRow.Field(Of String)(Silos.SalesOrderLine_ForeignAssetConfirmedSummaryList.Fields.ORIGINATORCLIENTNAME)), False, False)
+
+        Dim originatorClientID As Integer = originatorClientRow.Field(Of Integer)(Silos.SalesOrderLine_ForeignAssetConfirmedSummaryList.Fields.ORIGINATORCLIENTID)
+        Dim originatorClientName As String = originatorClientRow.Field(Of String)(Silos.SalesOrderLine_ForeignAssetConfirmedSummaryList.Fields.ORIGINATORCLIENTNAME)
+
+        ' Only lines of the Foreign consignment type are listed for this originator client. All
+        ' other filters are left as Nothing.
+        Dim foreignAssetCache As CacheItem = DataLayer.SalesOrderLine_ForeignAssetConfirmedList.Get(
+          pSalesOrderLineID:=Nothing,
+          pProductTypeID:=Nothing,
+          pCustomerID:=Nothing,
+          pDeliveryAddressID:=Nothing,
+          pOriginatorClientID:=originatorClientID,
+          pConsignmentClientID:=Nothing,
+          pConsignmentTypeID:=CInt(General.lkpTypeConsignmentType.Foreign))
+        ' A failed detail read ends the job here, even if earlier clients were already emailed and
+        ' marked.
+        If Not foreignAssetCache.Success Then
+          Return Me.JobCompletionResult(foreignAssetCache)
+        End If
+        ' A client with no matching lines gets no file and no email, and nothing is marked.
+        If Not foreignAssetCache.IsEmpty Then
+          ' The file name carries the client name and the run date as two-digit day, full month
+          ' name and four-digit year. The email subject uses the same text without ".csv".
+          Dim originatorClientDetailCSVFilename As String = String.Format("Foreign Assets (Confirmed) - {0} - {1:dd MMMM yyyy}.csv", originatorClientName, SysDate)
+          Dim originatorClientDetailCSVHelper As New CSVExportHelper(
+            New CSVExportModel() With {
+            .OutputFilename = originatorClientDetailCSVFilename,
+            .DataSource = foreignAssetCache.Data,
+            .Columns = New List(Of CSVColumn) From {
+              New CSVColumn() With {.Caption = "Serial No", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.ASSETSERIALNO},
+              New CSVColumn() With {.Caption = "Asset Type", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.ASSETTYPENAME},
+              New CSVColumn() With {.Caption = "Manufacturer", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.MANUFACTURERNAME},
+              New CSVColumn() With {.Caption = "Model", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.ASSETMODELNAME},
+              New CSVColumn() With {.Caption = "Year", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.MANUFACTUREYEAR},
+              New CSVColumn() With {.Caption = "Badge", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.BADGECLIENTNAME},
+              New CSVColumn() With {.Caption = "Label", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.LABELCLIENTNAME},
+              New CSVColumn() With {.Caption = "GUID", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.MANUFACTURERSERIALNO},
+              New CSVColumn() With {.Caption = "Module Serial No", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.MODULESERIALNO},
+              New CSVColumn() With {.Caption = "Date Received", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.COMPOSITEDELIVERYDATE, .Format = Constants.Format.Date},
+              New CSVColumn() With {.Caption = "CO Number", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.SALESORDERNO},
+              New CSVColumn() With {.Caption = "Consignment Client", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.CONSIGNMENTCLIENTNAME},
+              New CSVColumn() With {.Caption = "Originator", .FieldName = Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.ORIGINATORCLIENTNAME}
+            }})
+
+          ' A failed export ends the job before any email goes out for this client.
+          If Not originatorClientDetailCSVHelper.ExportCSVFile() Then
+            Return Me.JobCompletionResult(String.Format("{0} creating the CSV file:{1}{1}{2}", "An error occurred while", vbNewLine, originatorClientDetailCSVHelper.ErrorMessage))
+          End If
+
+          Dim sendEmailResult As JobHelperResult = SendEmail(originatorClientID, originatorClientName, originatorClientDetailCSVHelper.FileFullName)
+
+          ' A failed send is only logged, and the loop continues. This client's lines stay
+          ' unmarked.
+          If sendEmailResult.IsCriticalError Then
+            Me.AddError(sendEmailResult.CriticalErrorMessage)
+          Else
+            ' Lines are marked only after a successful send, one call per sales order line. If a
+            ' call fails partway, the lines before it stay marked and the job stops.
+            For Each foreignAssetRow As DataRow In foreignAssetCache.Data.Rows
+              Dim emailSentResult As ProcResult = DataLayer.SalesOrderLine_ForeignAssetOriginatorClientEmailSent.Execute(foreignAssetRow.Field(Of Integer)(Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.SALESORDERLINEID))
+              If Not emailSentResult.Success Then
+                Return Me.JobCompletionResult(emailSentResult)
+              End If
+            Next
+          End If
+        End If
+      Next
+
+      Return Me.JobCompletionResult
+
+    End Function
+
+#End Region
+
+#Region " Private Functions "
+
+    ''' <summary>
+    ''' Builds and sends one email with the CSV attached. Returns the first failure from reading
+    ''' recipients, reading config, adding recipients or sending.
+    ''' </summary>
+    Private Function SendEmail(ByVal originatorClientID As Integer, ByVal originatorClientName As String, ByVal attachmentFilePath As String) As JobHelperResult
+      Dim recipientsCacheItem As CacheItem = DataLayer.ForeignAsset_OriginatorRecipientList.Get(originatorClientID)
+      If Not recipientsCacheItem.Success Then
+        Return New JobHelperResult(recipientsCacheItem.ExtendedErrorMessage)
+      End If
+
+      Dim configCache As CacheItem = DataLayer.Config.Get()
+      If Not configCache.Success Then
+        Return New JobHelperResult(configCache.ExtendedErrorMessage)
+      End If
+
+      ' The body text comes from row 0 of config, so config must hold exactly one row.
+      If Not configCache.IsSingleRow Then
+        Return New JobHelperResult(configCache.SingleRowDataErrorMessage)
+      End If
+
+      Dim email As New EmailHelper(9) With {
+        .Subject = String.Format("Foreign Assets (Confirmed) - {0} - {1:dd MMMM yyyy}", originatorClientName, SysDate),
+        .Body = configCache.Data.Rows(0).Field(Of String)(Silos.Config.Fields.FOREIGNASSET_ORIGINATORCLIENTEMAILTEXT)}
+      email.AddAttachment(attachmentFilePath)
+
+      ' Each recipient row supplies its address, display name and CC/BCC flags.
+      Dim recipientResult As JobHelperResult = email.AddRecipientData(recipientsCacheItem, Silos.ForeignAsset_OriginatorRecipientList.Fields.EMAILADDRESS, Silos.ForeignAsset_OriginatorRecipientList.Fields.DISPLAYNAME, Silos.ForeignAsset_OriginatorRecipientList.Fields.ISCC, Silos.ForeignAsset_OriginatorRecipientList.Fields.ISBCC)
+      If recipientResult.IsCriticalError Then
+        Return recipientResult
+      End If
+
+      Return email.Send()
+    End Function
+
+#End Region
+
+  End Class
+End Namespace

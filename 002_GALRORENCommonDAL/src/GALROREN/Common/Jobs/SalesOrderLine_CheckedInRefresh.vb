@@ -1,0 +1,45 @@
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.Helpers.APSV.DataLayer
+Imports System.Data.SqlClient
+Imports GALROREN.Common.Helpers
+Imports GALROREN.Common.Jobs.Models
+Imports GALROREN.Common.DAL.Framework
+
+Namespace Global.GALROREN.Common.Jobs
+''' <summary>
+''' Executes SalesOrderLine_CheckedInRefresh stored procedure
+''' </summary>
+Public Class SalesOrderLine_CheckedInRefresh
+    Inherits BaseJob
+
+    Public Sub New(jobExecution As JobExecution)
+        MyBase.New(jobExecution)
+    End Sub
+
+    ''' <summary>
+    ''' No parameters are read; every run issues the same call with a fixed timeout of 1800.
+    ''' </summary>
+    Public Overrides Function Execute() As JobExecutionResult
+
+        Me.AddInfo("EXEC usp_ProcessSalesOrderLine_CheckedInRefresh", False, False)
+
+        '######## Stored Proc Parameters ########
+        '#######################################
+
+        Dim statusMessage As ProcResult = GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_CheckedInRefresh.Execute(1800)
+
+        ' A failed result returns immediately, so its information text never reaches the log.
+        If Not statusMessage.Success Then
+            Return FailureStateMachineResult(statusMessage, Nothing)
+        End If
+
+        If statusMessage.HasInformation Then
+            Me.AddInfo(statusMessage.InformationString, True, False)
+        End If
+
+        Return JobCompletionResult
+
+    End Function
+
+End Class
+End Namespace

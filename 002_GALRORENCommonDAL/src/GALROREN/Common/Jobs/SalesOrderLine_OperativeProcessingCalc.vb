@@ -1,0 +1,46 @@
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.Helpers.APSV.DataLayer
+Imports System.Data.SqlClient
+Imports GALROREN.Common.Helpers
+Imports GALROREN.Common.Jobs.Models
+Imports GALROREN.Common.DAL.Framework
+
+Namespace Global.GALROREN.Common.Jobs
+''' <summary>
+''' Executes SalesOrderLine_OperativeProcessingCalc stored procedure
+''' </summary>
+Public Class SalesOrderLine_OperativeProcessingCalc
+    Inherits BaseJob
+
+    Public Sub New(jobExecution As JobExecution)
+        MyBase.New(jobExecution)
+    End Sub
+
+    ''' <summary>
+    ''' Every run, scheduled or manual, makes the same parameterless call with timeout 600.
+    ''' </summary>
+    Public Overrides Function Execute() As JobExecutionResult
+
+        Me.AddInfo("EXEC usp_ProcessSalesOrderLine_OperativeProcessingCalc", False, False)
+
+        '######## Stored Proc Parameters ########
+        '#######################################
+
+        Dim statusMessage As ProcResult = GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_OperativeProcessingCalc.Execute(600)
+
+        ' Failure is returned before the information check, so information from a failed call is
+        ' not logged.
+        If Not statusMessage.Success Then
+            Return FailureStateMachineResult(statusMessage, Nothing)
+        End If
+
+        If statusMessage.HasInformation Then
+            Me.AddInfo(statusMessage.InformationString, True, False)
+        End If
+
+        Return JobCompletionResult
+
+    End Function
+
+End Class
+End Namespace

@@ -1,0 +1,76 @@
+Imports GALROREN.Common.DAL
+Imports RalnoRo.Reporting.Interfaces
+Imports GALROREN.Common.DAL.Framework
+Imports GALROREN.Common.DAL.Silos
+Imports GALROREN.Common.Helpers.APSV.DataLayer
+Imports GALROREN.Common.Structures
+Imports RalnoRo.Reporting.Constants.AlignmentH
+Imports RalnoRo.Reporting.Constants
+Imports RalnoRo.Reporting.Sections
+Imports RalnoRo.Reporting.Rendering
+
+Namespace Global.GALROREN.Common.Reports.DispatchOrder_DispatchPallet.Excel
+''' <summary>
+''' Excel report of the dispatch pallets for a location, dispatch order and dispatch load. The data
+''' is loaded once, in the constructor, and every grid reads that loaded copy.
+''' </summary>
+Public Class Report
+    Implements IReport
+
+    Private _report As RalnoRoReport
+
+    Private ReadOnly _dispatchOrderID As Integer?
+    Private ReadOnly _locationID As Integer?
+    Private ReadOnly _dispatchLoadID As Integer?
+    Private ReadOnly _stockLocation_DispatchPalletListCacheItem As CacheItem
+
+    Public ReadOnly Property DocumentFileName As String Implements IReport.DocumentFileName
+
+    Public Sub New(DispatchOrderID As Integer?, LocationID As Integer?, DispatchLoadID As Integer?)
+        DocumentFileName = "Dispatch Pallets Report"
+
+        _dispatchOrderID = DispatchOrderID
+        _locationID = LocationID
+        _dispatchLoadID = DispatchLoadID
+
+        ' The argument order (location, order, load) differs from the constructor's. A failed load
+        ' throws here, so no half-built report can exist.
+        _stockLocation_DispatchPalletListCacheItem = StockLocation_DispatchPalletList.Get(Nothing, _locationID, _dispatchOrderID, _dispatchLoadID)
+        If Not _stockLocation_DispatchPalletListCacheItem.Success Then
+            Throw New CacheItemException(_stockLocation_DispatchPalletListCacheItem)
+        End If
+
+    End Sub
+
+    Function GenerateReport() As RalnoRoReport Implements IReport.GenerateReport
+        ' Each call builds a new report and replaces _report. The grid method below must run after
+        ' this line because it reads _report.PageType.
+        _report = New RalnoRoReport(PageTypes.A4_Landscape, _stockLocation_DispatchPalletListCacheItem.Data)
+
+        StockLocation_DispatchPalletListGrid()
+
+        Return _report
+    End Function
+
+    Private Sub StockLocation_DispatchPalletListGrid()
+
+        Dim gsStockLocation_DispatchPalletList = New GridSection(_report.PageType, _stockLocation_DispatchPalletListCacheItem.Data, AbstractBorderType.All)
+
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.DISPATCHPALLETSTOCKLOCATIONNAME, Constants.ColumnType.Text, , Left, "Dispatch" + vbCrLf + "Pallet", columnWidth:=150)
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.LOCATIONNAME, Constants.ColumnType.Text, , Left, "Location", columnWidth:=150)
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, Constants.ColumnType.Text, , Left, "Stock" + vbCrLf + "Location", columnWidth:=150)
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.DISPATCHLOADNOTEXT, Constants.ColumnType.Text, , Left, "Dispatch" + vbCrLf + "Load", columnWidth:=90)
+        ' "{0:n0}" shows whole numbers with group separators, so 1234 appears as "1,234". vbCrLf
+        ' splits the header over two lines.
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.LAYERCOUNT, Constants.ColumnType.Number, , Right, "No of" + vbCrLf + "Layers", , , 60, , , "{0:n0}")
+        ' This is the only column with a Sum summary. Layer counts are not totalled.
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.SALESORDERLINE_ISINSTOCKCOUNT, Constants.ColumnType.Number, Constants.ColumnSummaryType.Sum, Right, "No of" + vbCrLf + "Assets", , , 60, , , "{0:n0}")
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.STOCKLOCATIONSTATUSNAME, Constants.ColumnType.Text, , Left, "Status", columnWidth:=150)
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.ADDEDTEXT, Constants.ColumnType.Text, , Left, "Added", columnWidth:=90)
+
+        _report.AddSection(gsStockLocation_DispatchPalletList)
+
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,9 @@
+Namespace Silos.AssetModel_InclAllModels
+    ''' <summary>
+    ''' Empty class. Expiry, timeout and row limit come from APSV.DataLayer.
+    ''' </summary>
+    Public Class CacheExpiry
+
+    End Class
+
+End Namespace

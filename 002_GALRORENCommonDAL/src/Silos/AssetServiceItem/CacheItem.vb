@@ -1,0 +1,4 @@
+Imports Microsoft.Data.SqlClient
+
+Namespace Silos.AssetServiceItem
+End Namespace

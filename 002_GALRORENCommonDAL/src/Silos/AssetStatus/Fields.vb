@@ -1,0 +1,32 @@
+Namespace Silos.AssetStatus
+''' <summary>
+''' Column names read by ApplyLinq through row.Field. Each must match a column returned by the
+''' stored procedure, so a renamed column has to be changed here too.
+''' </summary>
+Public Module Fields
+    Public ASSETSTATUSID As String = "ASSETSTATUSID"
+
+    Public ASSETSTATUSNAME As String = "ASSETSTATUSNAME"
+
+    Public TRAFFICLIGHTID As String = "TRAFFICLIGHTID"
+
+    Public CANBESERVICECONTRACTTRANSFER As String = "CANBESERVICECONTRACTTRANSFER"
+
+    Public ISALLCHECKEDINANDNOTTRANSFERRED As String = "ISALLCHECKEDINANDNOTTRANSFERRED"
+
+    Public ISALLINSTOCK As String = "ISALLINSTOCK"
+
+    Public ISNOTCOMPOSITE As String = "ISNOTCOMPOSITE"
+
+    Public CANBEDISPATCHAPPROVAL As String = "CANBEDISPATCHAPPROVAL"
+
+    Public COMPOSITECANBEDESTRUCTIONAPPROVAL As String = "COMPOSITECANBEDESTRUCTIONAPPROVAL"
+
+    Public ISALLCRITICALFAILWITHWARRANTY As String = "ISALLCRITICALFAILWITHWARRANTY"
+
+    Public ISCHECKEDINSERVICECONTRACTREQ As String = "ISCHECKEDINSERVICECONTRACTREQ"
+
+    Public ISALLREPATASSET As String = "ISALLREPATASSET"
+
+End Module
+End Namespace

@@ -1,0 +1,104 @@
+Imports GALROREN.Common.DAL.Constants
+Imports GALROREN.Common.DAL.Framework
+Imports Microsoft.Data.SqlClient
+Namespace Silos.AssetStorage_Auto
+Public Class API
+
+  Private _appDbCredentials As AppDBCredentials
+
+  Dim _infoMessage As System.Text.StringBuilder
+
+  ''' <summary>
+  ''' The procedure takes no parameters. OverrideQueryTimeout lets a caller give a long automatic
+  ''' pass a different limit from the configured one.
+  ''' </summary>
+  Public Function Execute(Optional OverrideQueryTimeout As Integer? = Nothing) As ProcResult
+
+    Dim Parameters As New List(Of SqlParameter) 'To define the passed in parameters
+    Dim ErrorMessage As String = Nothing
+    GALROREN.Common.Helpers.APSV.LastActivityDateTime = Date.Now
+    Try
+
+      Dim results As New ProcResult With {
+        .ProcName = "usp_ProcessAssetStorage_Auto",
+        .RootName = "AssetStorage_Auto",
+        .Parameters = Parameters,
+        .ProcType = Enums.ProcType.PROCESS}
+
+      GALROREN.Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
+
+      Dim conn As New Connection
+      Dim cmd As New SqlCommand
+      Dim startTicks As Long = Date.Now.Ticks
+      Try
+        If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
+          Throw New Exception(conn.ConnectionError)
+        End If
+        cmd.Connection = conn.Conn
+        cmd.CommandType = CommandType.StoredProcedure
+        ' A supplied value wins even when it is 0, which SqlCommand treats as no time limit. A
+        ' negative value throws on assignment. Only Nothing falls back to the configured timeout
+        ' for 17128.
+        cmd.CommandTimeout = If(OverrideQueryTimeout, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17128)) 'Define the command timeout 
+        cmd.CommandText = results.ProcName
+        cmd.Parameters.AddRange(Parameters.ToArray)
+        ' A new buffer for each call. Finally hands it to results even when execution throws.
+        _infoMessage = New Text.StringBuilder()
+        AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+        cmd.ExecuteNonQuery()
+        If Not GALROREN.Common.Helpers.APSV.IsWeb Then
+          'As this is an actual process the web cache expiry must be updated to prevent the web from using cache
+          GALROREN.Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(17128)
+        End If
+        ' Exceptions are passed to Finalise and never rethrown. Callers must check the returned
+        ' ProcResult.
+        results.Finalise(ErrorMessage, startTicks, Nothing, Nothing, Nothing, False)
+      Catch ex1 As SqlException
+        results.Finalise(ErrorMessage, startTicks, Nothing, Nothing, ex1, False)
+      Catch ex As Exception
+        results.Finalise(ErrorMessage, startTicks, Nothing, ex, Nothing, False)
+      Finally
+        results.Information = _infoMessage
+        ' The handler is detached before the connection closes, so the connection keeps no
+        ' reference to this instance.
+        If Not cmd.Connection Is Nothing Then RemoveHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+        'This also clears cache as well
+        CacheExpiry.ExpireProcessRelatedCache()
+        If conn IsNot Nothing Then conn.CloseConn()
+        conn.Dispose()
+      End Try
+
+      Return results
+    Finally : GALROREN.Common.Helpers.APSV.HideDALHourGlass?.Invoke() : End Try
+  End Function
+
+  Private Sub Proc_InfoMessage(sender As Object, e As SqlInfoMessageEventArgs)
+    _infoMessage.AppendLine(e.Message)
+  End Sub
+
+#Region "New"
+
+  Sub New(appDbCredentials As AppDBCredentials)
+    _appDbCredentials = appDbCredentials
+  End Sub
+#End Region
+
+#Region "Cache Properties"
+
+  Friend Property CacheItemList As New System.Collections.Concurrent.BlockingCollection(Of GALROREN.Common.DAL.Framework.CacheItem)
+
+  Friend Property CacheName As String = "AssetStorage_Auto"
+
+  ''' <summary>
+  ''' True only when exactly one item has this id. Duplicates count as absent.
+  ''' </summary>
+  Public ReadOnly Property CacheExists(ByVal id As Long) As Boolean
+    Get
+      Return (From item In CacheItemList Where item.CacheItemID = id).Count = 1
+    End Get
+  End Property
+
+#End Region
+
+End Class
+End Namespace

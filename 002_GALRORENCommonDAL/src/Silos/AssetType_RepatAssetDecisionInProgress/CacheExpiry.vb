@@ -1,0 +1,12 @@
+Imports GALROREN.Common.DAL.Silos.usp
+
+Namespace Silos.AssetType_RepatAssetDecisionInProgress
+
+''' <summary>
+''' Declares no members. This silo keeps no expiry logic of its own.
+''' </summary>
+Public Class CacheExpiry
+
+End Class
+
+End Namespace

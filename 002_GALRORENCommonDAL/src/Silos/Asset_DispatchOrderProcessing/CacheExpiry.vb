@@ -1,0 +1,8 @@
+Namespace Silos.Asset_DispatchOrderProcessing
+''' <summary>
+''' Has no members, and nothing in this silo's API or CacheItem uses it.
+''' </summary>
+Public Class CacheExpiry
+
+End Class
+End Namespace

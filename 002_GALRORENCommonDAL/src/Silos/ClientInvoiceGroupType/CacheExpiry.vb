@@ -1,0 +1,4 @@
+Namespace Silos.ClientInvoiceGroupType
+Public Class CacheExpiry
+End Class
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Silos.ClientInvoiceLine_PalletStorage
+''' <summary>
+''' Declares no members, so it adds no expiry settings or behaviour.
+''' </summary>
+Public Class CacheExpiry
+End Class
+End Namespace

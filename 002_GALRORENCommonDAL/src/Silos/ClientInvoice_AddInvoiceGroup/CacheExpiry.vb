@@ -1,0 +1,54 @@
+Imports GALROREN.Common.DAL.Helpers
+Imports GALROREN.Common.Helpers
+
+Namespace Silos.ClientInvoice_AddInvoiceGroup
+Public Class CacheExpiry
+
+  ''' <summary>
+  ''' Runs after an invoice-group add and clears every cached invoice, invoice-line, credit and
+  ''' debit line, file, query, summary-line and sales-order list, since any of them may now hold
+  ''' stale rows. Whole lists are cleared rather than single IDs, so the next read of each reloads
+  ''' from the database.
+  ''' </summary>
+  Public Shared Sub ExpireProcessRelatedCache()
+    APSV.DataLayer.ClientInvoice.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoice_EmailList.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoice_InvoiceWebList.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoice_List.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoice_Search.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoice_StatementWebList.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoice_Web.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceCreditLine.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceCreditLine_List.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceDebitLine.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceDebitLine_List.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceFile.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceFile_WebList.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceLine.CacheItemList.Clear()
+    ' Unlike the manual-add expiry, this one also clears the asset, storage, transport, fee,
+    ' report and tonne line lists and the pending and simple summary lists.
+    APSV.DataLayer.ClientInvoiceLine_AssetActivity.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceLine_AssetStorage.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceLine_CostPlusTransport.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceLine_ExportList.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceLine_MonthlyFee.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceLine_PalletStorage.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceLine_ReportList.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceLine_Summary.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceLine_TonneDestroyed.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceQuery.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceQuery_List.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceSummaryLine.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceSummaryLine_FullList.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceSummaryLine_PendingList.CacheItemList.Clear()
+    APSV.DataLayer.ClientInvoiceSummaryLine_SimpleList.CacheItemList.Clear()
+    APSV.DataLayer.SalesOrder.CacheItemList.Clear()
+    APSV.DataLayer.SalesOrder_Add.CacheItemList.Clear()
+    APSV.DataLayer.SalesOrder_List.CacheItemList.Clear()
+    APSV.DataLayer.SalesOrder_Report.CacheItemList.Clear()
+    APSV.DataLayer.SalesOrder_SalesOrderLoadList.CacheItemList.Clear()
+    APSV.DataLayer.SalesOrder_Search.CacheItemList.Clear()
+  End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,8 @@
+Namespace Silos.Config_ConveyorMode
+''' <summary>
+''' Declares no members, so it holds no state or behaviour.
+''' </summary>
+Public Class CacheExpiry
+
+End Class
+End Namespace

@@ -1,0 +1,10 @@
+Imports GALROREN.Common.DAL.Framework
+
+Namespace Silos.ConveyorLane_List
+
+''' <summary>
+''' Holds no members; expiry comes from each item's ExpiryDateTime.
+''' </summary>
+Public Class CacheExpiry
+End Class
+End Namespace

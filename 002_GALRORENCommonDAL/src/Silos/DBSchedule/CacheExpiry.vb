@@ -1,0 +1,7 @@
+Namespace Silos.DBSchedule
+  ''' <summary>
+  ''' Declares no members. Expiry comes from GetCacheExpiryMins in Get.
+  ''' </summary>
+  Public Class CacheExpiry
+  End Class
+End Namespace

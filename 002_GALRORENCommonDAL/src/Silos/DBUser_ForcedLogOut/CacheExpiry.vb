@@ -1,0 +1,7 @@
+Namespace Silos.DBUser_ForcedLogOut
+''' <summary>
+''' Declares no members; expiry is read from each item's ExpiryDateTime.
+''' </summary>
+Public Class CacheExpiry
+End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace Silos.DBUser_SQLServerList
+    Public Class CacheExpiry
+    End Class
+End Namespace

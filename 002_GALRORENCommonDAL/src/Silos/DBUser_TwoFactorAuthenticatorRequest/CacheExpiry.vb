@@ -1,0 +1,337 @@
+Imports GALROREN.Common.DAL.Helpers
+
+Namespace Silos.DBUser_TwoFactorAuthenticatorRequest
+''' <summary>
+''' Holds only the shared cache-clearing routine. It keeps no state of its own, so there is nothing
+''' to create, configure or dispose before calling it.
+''' </summary>
+Public Class CacheExpiry
+
+  ''' <summary>
+  ''' Clears the cache list of every data-layer type named below, one call after another, with no
+  ''' lock held across the calls. A read on another thread that lands between two Clear calls can
+  ''' see some lists already empty and others still holding their old entries. Callers that need
+  ''' every cache cleared together must keep such reads out until this returns. Nothing here catches
+  ''' exceptions, so if one Clear throws, every list after it keeps its entries and the exception
+  ''' reaches the caller.
+  ''' </summary>
+  Public Shared Sub ExpireProcessRelatedCache()
+
+    ' Each CacheItemList is reached through its type name, so there is one list per type, shared
+    ' by every caller in the process. Clearing it here drops the entries for all users of that
+    ' type at once, not only the entries the caller itself looked up. Types are sorted by name
+    ' within each block, which makes a missing or doubled line easier to spot when the list is
+    ' edited.
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_DispatchOrderProcessing.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_DispatchPalletList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_Editor.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_Export.CacheItemList.Clear()
+    ' Asset and each of its Asset_ list, search, export and web types hold separate lists.
+    ' Clearing one never empties another, so each needs its own line.
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_MissingStockLocationID.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_OverviewList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_Query.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_Search.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_StockCageList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_StockTakeSearch.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_StocktakeSimpleSearch.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_Web.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Asset_WebList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetCheckIn.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetCheckIn_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetEvent.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetMatchType.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetPreCheckIn_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetPreCheckInItem_ExportList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetPreCheckInItem_FullList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetPreCheckInItem_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetPreCheckInItem_Search.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetPreCheckInItem_SummaryList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetServiceFile.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetServiceItem.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetServiceItem_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetStatus.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetStatus_CurrentList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetStorage.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetStorage_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetStorage_ReportList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetStorage_Summary_ReportList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.AssetType.CacheItemList.Clear()
+    ' Client asset, model and type lookups are listed apart from the Asset types above. Their
+    ' entries are dropped by this same call, not by clearing Asset.
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientAsset.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientAsset_ValbeTro_ImportCount.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientAssetModel.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientAssetType_List.CacheItemList.Clear()
+    ' Invoice, invoice-line, invoice-query and price caches follow. Each one named here holds its
+    ' own list, and each needs its own Clear.
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_EmailList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_InvoiceWebList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_Search.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_StatementWebList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_Web.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceEmail.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceFile.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceFile_WebList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceGroup.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceLine_AssetActivity.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceLine_ReportList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceLine_Summary.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceLine_TonneDestroyed.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceLineType_GridList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceQuery.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceQuery_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceQueryFile.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientPrice_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientPriceItem.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientPriceReview.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientPriceReview_FullList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ClientPriceReview_List.CacheItemList.Clear()
+    ' Conveyor configuration, lane and owner lookups are cleared with the processing data, so any
+    ' value they had cached before this call is gone afterwards.
+    GALROREN.Common.Helpers.APSV.DataLayer.Config_ConveyorMode.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Config_ConveyorWebDetails.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Contact_InvoiceRecipientList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Contact_StatementApprovalContactList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ConveyorAsset.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ConveyorLane.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ConveyorLane_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ConveyorLaneOwnerClient.CacheItemList.Clear()
+    ' DBUser_SimpleList sits among the business types rather than in the security block further
+    ' down. It is cleared on every call, like the DBUser types there.
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUser_SimpleList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_SimpleList.CacheItemList.Clear()
+    ' Destruction certificate and its list types are cleared together; each holds its own list.
+    GALROREN.Common.Helpers.APSV.DataLayer.DestructionCertificate.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DestructionCertificate_AssetList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DestructionCertificate_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DestructionCertificate_WebList.CacheItemList.Clear()
+    ' Dispatch load and dispatch order types follow. The lists keyed by a load or order ID, such
+    ' as DispatchOrder_ByDispatchLoadID, are cleared whole; no single ID is singled out.
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchLoad.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchLoad_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchLoad_SimpleList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchLoadOrder.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrder.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrder_ByDispatchLoadID.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrder_DispatchList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrder_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrder_SimpleList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrder_StockCageValidate.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrderAssetType.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrderAssetType_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrderFile.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrderStockLocation_LayerList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.FileRef.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.FileRef_OrphanList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ForeignAsset_ConsignmentRecipientList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ForeignAsset_OriginatorRecipientList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Haulier.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.InvoiceLineType_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.InvoiceLineType_SimpleList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Location.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ManufactureYear.CacheItemList.Clear()
+    ' Movement list and report types each hold their own list, separate from StockLocationMovement
+    ' further down.
+    GALROREN.Common.Helpers.APSV.DataLayer.Movement_AssetList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Movement_CheckInMovedFromConveyorList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Movement_CheckInMovedFromConveyorWebList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Movement_DispatchOrderProcessedList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Movement_DispatchOrderProcessedWebList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Movement_DispatchPalletList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Movement_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Movement_ReportList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Movement_StockCageAssetList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Movement_StocktakeList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.MovementType_SimpleList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.NominalCode.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.PickList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.PickList_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.PickListItem.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.PickListItem_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.RepatAsset_SuggestedOwnerRecipientList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.RepatAssetAction.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.RepatAssetAction_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.RepatAssetActionFile.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.RepatAssetAllOwner_RecipientList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.RepatAssetDecision.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.RepatAssetStatus.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ReportFile.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ReportFile_Pending.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ReturnReason.CacheItemList.Clear()
+    ' SalesOrder and its list, search, report and recipient types are cleared here, ahead of the
+    ' SalesOrderLine block.
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrder.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrder_Add.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrder_ConsignmentRecipientList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrder_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrder_OriginatorRecipientList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrder_Report.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrder_SalesOrderLoadList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrder_Search.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderAssetType_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderFile.CacheItemList.Clear()
+    ' Each list-, report-, search- and summary-shaped SalesOrderLine type keeps a CacheItemList
+    ' separate from SalesOrderLine itself. Clearing SalesOrderLine alone would leave those views
+    ' holding the rows they had already cached, which is why every one of them is listed.
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_AssetMatchTypeID.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_AssetSerialNoList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_AuditTrail.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ByAssetID.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ByDispatchLoadID.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ByDispatchOrderID.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_CheckedInList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_CheckedInWebList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_CheckInEditor.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ConveyorList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_DestructionApprovalList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_DestructionList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_DispatchApprovalList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedSummaryList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionInProgressList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionReviewList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ForeignAssetDispatchDestructionList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ForeignAssetPendingList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ForeignAssetPendingSummaryList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_IsCheckedInServiceContractReq.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_LastCheckedIn.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_MissingFileRefID.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_MoreWorkReq.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_OperativeDestructionList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_OperativeProcessingList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_OperativeSummarySubTotalList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_OperativeSummaryTotalList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_OriginalServiceContractList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ProcessingCheckInPhotoList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ProcessingForeignAssetDecisionList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ProcessingSearch.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ReceivedAsset_ReportList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_RepatAllOwnerEmailList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_RepatAssetActionList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_RepatAssetDecisionInProgressList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_RepatAssetDecisionReviewList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_RepatAssetDispatchDestructionList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_RepatList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_RepatriationTransferList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_ServiceContractTransferList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_SimpleList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_StockLayerStockLocationEditor.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_Summary_ReportList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_UndoDispatchApprovalList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_WebAuditTrail.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLineFile.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLoad.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLoad_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLoad_Search.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderStatus.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderTransferLine_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderType.CacheItemList.Clear()
+    ' Service contract and service type lookups are cleared with the rest, including
+    ' ServiceType_All, which holds its own list apart from ServiceType.
+    GALROREN.Common.Helpers.APSV.DataLayer.ServiceContract.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ServiceContract_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ServiceContract_SimpleList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ServiceContractFile.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ServiceContractItem_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ServiceType.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ServiceType_All.CacheItemList.Clear()
+    ' Stock location types follow, including the Suggested lookups keyed by an asset or a
+    ' check-in. Each holds its own list, and clearing one leaves the others untouched.
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_CheckInArea.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DeliveryPalletCheckIn.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchLayerList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchLayerSimpleList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchPallet.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchPalletIsCompleteOrClosedList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchPalletLabel.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchPalletList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_HandlingUnit.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_HandlingUnitList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_ItemList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_ItemReportList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_StockCage.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_StockCageByHandlingUnitList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_StockCageList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_StockCageSimpleList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_StockLayerList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_StockLayerSimpleList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_StockLocationList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_SuggestedDispatchPallet.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_SuggestedStockCageByAssetID.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_SuggestedStockCageCheckIn.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_Summary.CacheItemList.Clear()
+    ' StockLocationMovement types hold lists apart from the Movement types above, so both sets
+    ' must be cleared.
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocationMovement_HandlingUnitStockCageList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocationMovement_ItemStockLocationList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocationMovement_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocationMovement_PickListList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocationMovement_ReportList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StockLocationMovement_StocktakeList.CacheItemList.Clear()
+    ' Stocktake asset, item and stock-location types, including the two count lookups, are each
+    ' cleared on their own line.
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeAsset.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeAsset_FullList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeAsset_WebList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeAssetAudit.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeItem.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeItem_FullList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeStockLocation.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeStockLocation_DispatchPalletList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeStockLocation_StockCageList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeStockLocation_StockLocationList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeItemCount.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.TemplateFile.CacheItemList.Clear()
+    ' VATRate closes the processing block, and the sort by name restarts at the next line.
+    GALROREN.Common.Helpers.APSV.DataLayer.VATRate.CacheItemList.Clear()
+    ' From here on the list covers user, role, permission, row-security and session types rather
+    ' than processing data. Every call therefore also drops cached security lookups such as
+    ' DBUser_DALSecurity, Permissions and RowSecurity. The next lookup of any of these cannot be
+    ' answered from the entries removed here.
+    GALROREN.Common.Helpers.APSV.DataLayer.DBSecurityGroup.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUser.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUser_IsAllPasswordResetEmailPending.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUser_IsTwoFactorAuthenticatorEmailPending.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUser_IsVerifyEmailPending.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUser_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUser_Options.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUser_SQLServerList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUserPermission.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUserRoleSecurity.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBUserRoleSecurity_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Permissions.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Permissions_Web.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.RowSecurity.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SQLUser_Invalid.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.SQLUser_Missing.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.UnauthorisedSession.CacheItemList.Clear()
+    ' Configuration, schedule, error-log and website-action caches are cleared as well. Lookups
+    ' through Config and Config_UpdateScript made after this call will not be answered from
+    ' entries cached before it.
+    GALROREN.Common.Helpers.APSV.DataLayer.Config.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.Config_UpdateScript.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBSchedule.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBScheduleJob.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.DBScheduler_List.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ErrorLog_SQLTimeoutAlertText.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ErrorLog_SQLTimeoutList.CacheItemList.Clear()
+    GALROREN.Common.Helpers.APSV.DataLayer.ErrorLog_Summary.CacheItemList.Clear()
+    ' This is the last of 270 Clear calls. A data-layer type that keeps its own CacheItemList is
+    ' cleared by this routine only once a line for it is added above. A type left out keeps
+    ' whatever it had cached after this returns.
+    GALROREN.Common.Helpers.APSV.DataLayer.WebsiteAction.CacheItemList.Clear()
+  End Sub
+
+End Class
+End Namespace

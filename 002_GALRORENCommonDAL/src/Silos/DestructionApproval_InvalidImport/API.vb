@@ -1,0 +1,165 @@
+Imports Microsoft.Data
+
+Namespace Silos.DestructionApproval_InvalidImport
+    ''' <summary>
+    ''' Caches invalid destruction approval imports per ConsignmentClientID until each item expires.
+    ''' </summary>
+    Public Class API
+
+#Region "Private Declarations"
+
+        Private ReadOnly _appDbCredentials As DAL.Framework.AppDBCredentials
+        ' Use a concurrent queue - FIFO stack
+        Friend Property CacheItemList As New Concurrent.BlockingCollection(Of DAL.Silos.DestructionApproval_InvalidImport.CacheItem)
+        Friend Property CacheName As String = "DestructionApproval_InvalidImport"
+
+#End Region
+
+#Region "Public Properties"
+
+        ''' <summary>
+        ''' True only when exactly one cached item has this ID.
+        ''' </summary>
+        Default Public ReadOnly Property CacheExists(ByVal id As Long) As Boolean
+            Get
+                Return CacheItemList.Where(Function(item) item.CacheItemID = id).Count = 1
+            End Get
+        End Property
+
+#End Region
+
+        Public Sub New(ByVal appDbCredentials As DAL.Framework.AppDBCredentials)
+
+            _appDbCredentials = appDbCredentials
+
+        End Sub
+
+        ''' <summary>
+        ''' Failures come back on the returned item rather than as exceptions.
+        ''' </summary>
+        Public Function [Get](Optional ByVal ConsignmentClientID As Integer? = Nothing) As CacheItem
+
+            Dim currentItem As New CacheItem(ConsignmentClientID)
+            currentItem.ProcName = "usp_GetDestructionApproval_InvalidImport"
+            currentItem.RootName = "DestructionApproval_InvalidImport"
+            currentItem.RootDisplayName = "DestructionApproval_InvalidImport"
+
+            Dim FailureCategoryMessage As String = Nothing
+            Dim storedProcStartTicks As Long
+
+            ' Alert the Activity Logging Service of some activity ;-)
+            Global.GALROREN.Common.Helpers.APSV.LastActivityDateTime = Date.Now
+
+            Try
+
+                ' Delete expired items from cache...
+                For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
+                    CacheItemList.TryTake(expiredItem)
+                Next
+
+                ' Try and find a suitable item in the cache...
+                For Each cachedItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)
+                    ' Both branches reuse only an ExactMatch on ConsignmentClientID, latest expiry
+                    ' first.
+                    If cachedItem.IsMaxRows Then
+                        If Not Global.GALROREN.Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ConsignmentClientID, ConsignmentClientID) Then
+                            Continue For
+                        End If
+                        currentItem = cachedItem
+                        Exit For
+                    Else
+                        If Global.GALROREN.Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ConsignmentClientID, ConsignmentClientID) Then
+                            currentItem = cachedItem
+                            Exit For
+                        End If
+                    End If
+                Next
+
+                ' If still no cached item, make the call to the data tier (sql sproc)...
+                If currentItem.MasterData Is Nothing Then
+
+                    ' The ID is the query start time in ticks; CacheExists looks items up by it.
+                    currentItem.CacheItemID = Date.Now.Ticks
+                    currentItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22566)
+                    currentItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22566)
+                    currentItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22566)
+
+                    ' For now, a direct ADO.Net call to the Sql stored proc...
+                    Dim dalConn As New DAL.Framework.Connection
+                    Dim sqlCmd As SqlClient.SqlCommand
+                    Dim sqlDA As New SqlClient.SqlDataAdapter
+                    Dim dt As New DataTable
+                    ' Timing starts before the connection opens, so Finalise counts connect time
+                    ' too.
+                    storedProcStartTicks = Date.Now.Ticks
+                    ' SQLParameters builds a new list on each read, so the command below gets its
+                    ' own list.
+                    currentItem.Parameters = currentItem.SQLParameters
+
+                    Try
+
+                        'update the show hour glass as query could take some time
+                        Global.GALROREN.Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
+
+                        ' A failed open is turned into an exception so the general Catch records
+                        ' it.
+                        If Not dalConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dalConn.ConnectionError)
+                        sqlCmd = New SqlClient.SqlCommand With {.Connection = dalConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = currentItem.QueryTimeout, .CommandText = currentItem.ProcName}
+                        sqlCmd.Parameters.AddRange(currentItem.SQLParameters.ToArray)
+                        sqlDA.SelectCommand = sqlCmd
+                        dt.BeginLoadData()
+                        sqlDA.Fill(dt)
+                        dt.EndLoadData()
+
+                        ' E.g. MaxRows 500 with 620 rows keeps the first 500 and sets IsMaxRows. A
+                        ' Nothing MaxRows cuts nothing.
+                        If (dt.Rows.Count > currentItem.MaxRows) Then
+                            currentItem.IsMaxRows = True
+                            ' A MaxRows of 0 leaves no rows, which makes CopyToDataTable throw;
+                            ' the general Catch then records a failure.
+                            dt = dt.AsEnumerable().Take(currentItem.MaxRows.Value).CopyToDataTable()
+                        End If
+                        currentItem.MasterData = dt
+                        ' Only added after Fill succeeds, so failed queries are never reused.
+                        CacheItemList.Add(currentItem)
+
+                        currentItem.Finalise(FailureCategoryMessage, storedProcStartTicks)
+
+                    Catch sqlExcep As SqlClient.SqlException
+                        currentItem.Finalise(FailureCategoryMessage, storedProcStartTicks, , , sqlExcep)
+                    Catch excep As Exception
+                        currentItem.Finalise(FailureCategoryMessage, storedProcStartTicks, , excep)
+                    Finally
+                        If dalConn IsNot Nothing Then dalConn.CloseConn()
+                        dalConn.Dispose()
+                        sqlDA.Dispose()
+                    End Try
+
+                    ' Failed results return before the max-rows handler runs.
+                    If currentItem.Success = False Then
+                        Return currentItem
+                    End If
+
+                End If
+
+                ' Do we surface an IsMaxRows error to the client??
+                If currentItem.IsMaxRows Then
+                    ' Also fires on cache hits, as IsMaxRows stays set on the cached item.
+                    Global.GALROREN.Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(currentItem)
+                End If
+
+                ' If successful, return the (just retrieved) cached item...
+                Return currentItem
+
+            Finally
+
+                ' Runs on every exit, cache hits included.
+                Global.GALROREN.Common.Helpers.APSV.HideDALHourGlass?.Invoke()
+
+            End Try
+
+        End Function
+
+    End Class
+
+End Namespace

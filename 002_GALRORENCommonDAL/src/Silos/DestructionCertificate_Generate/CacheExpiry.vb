@@ -1,0 +1,235 @@
+Imports GALROREN.Common.DAL.Helpers
+Imports GALROREN.Common.Helpers
+
+Namespace Silos.DestructionCertificate_Generate
+	''' <summary>
+	''' Holds no state; its only job is to drop the cached lists that a destruction certificate can
+	''' make out of date.
+	''' </summary>
+	Public Class CacheExpiry
+		''' <summary>
+		''' Every list is reached through its type rather than an instance, so each clear affects
+		''' every caller in the process, not just the one generating the certificate. There is no
+		''' try/catch, so if one Clear throws, the method stops there and every cache listed after
+		''' it stays filled. The clears are separate calls with no lock around them, so they do not
+		''' happen as one step. A read running at the same time can find some lists already emptied
+		''' and others not yet. Any new cached list whose content depends on asset, order line,
+		''' stock, dispatch, movement, contract or invoice data must be added here, or it will keep
+		''' serving rows from before the certificate.
+		''' </summary>
+		Public Shared Sub ExpireProcessRelatedCache()
+			' Nothing in this method depends on the order of the clears. The entries are kept
+			' alphabetical so that a missing or repeated name is easy to spot.
+			APSV.DataLayer.Asset.CacheItemList.Clear()
+			APSV.DataLayer.Asset_DispatchOrderProcessing.CacheItemList.Clear()
+			APSV.DataLayer.Asset_DispatchPalletList.CacheItemList.Clear()
+			APSV.DataLayer.Asset_Editor.CacheItemList.Clear()
+			APSV.DataLayer.Asset_Export.CacheItemList.Clear()
+			APSV.DataLayer.Asset_List.CacheItemList.Clear()
+			APSV.DataLayer.Asset_MissingStockLocationID.CacheItemList.Clear()
+			APSV.DataLayer.Asset_OverviewList.CacheItemList.Clear()
+			APSV.DataLayer.Asset_Query.CacheItemList.Clear()
+			APSV.DataLayer.Asset_Search.CacheItemList.Clear()
+			APSV.DataLayer.Asset_SimpleSearch.CacheItemList.Clear()
+			APSV.DataLayer.Asset_StockCageList.CacheItemList.Clear()
+			APSV.DataLayer.Asset_StockTakeSearch.CacheItemList.Clear()
+			APSV.DataLayer.Asset_StocktakeSimpleSearch.CacheItemList.Clear()
+			APSV.DataLayer.Asset_Web.CacheItemList.Clear()
+			APSV.DataLayer.Asset_WebList.CacheItemList.Clear()
+			APSV.DataLayer.AssetCheckIn_ByUniqueIdentifier.CacheItemList.Clear()
+			APSV.DataLayer.AssetCheckIn_List.CacheItemList.Clear()
+			' Asset events are cleared with the asset lists, so any event list shown next to an
+			' asset matches the reloaded asset.
+			APSV.DataLayer.AssetEvent.CacheItemList.Clear()
+			APSV.DataLayer.AssetModel_ForeignAssetDecisionInProgress.CacheItemList.Clear()
+			APSV.DataLayer.AssetModel_RepatAssetDecisionInProgress.CacheItemList.Clear()
+			APSV.DataLayer.AssetPreCheckInItem_ExportList.CacheItemList.Clear()
+			APSV.DataLayer.AssetPreCheckInItem_FullList.CacheItemList.Clear()
+			APSV.DataLayer.AssetPreCheckInItem_Search.CacheItemList.Clear()
+			APSV.DataLayer.AssetPreCheckInItem_SummaryList.CacheItemList.Clear()
+			APSV.DataLayer.AssetServiceFile.CacheItemList.Clear()
+			APSV.DataLayer.AssetServiceItem.CacheItemList.Clear()
+			APSV.DataLayer.AssetServiceItem_List.CacheItemList.Clear()
+			APSV.DataLayer.AssetStatus_CurrentList.CacheItemList.Clear()
+			APSV.DataLayer.AssetStorage_List.CacheItemList.Clear()
+			APSV.DataLayer.AssetStorage_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.AssetStorage_Summary_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.AssetStorage_SummaryList.CacheItemList.Clear()
+			APSV.DataLayer.AssetType_ForeignAssetDecisionInProgress.CacheItemList.Clear()
+			APSV.DataLayer.AssetType_RepatAssetDecisionInProgress.CacheItemList.Clear()
+			' Invoice line lists are cleared as well, including the destroyed-tonnage and
+			' asset-activity views, so billing figures are not read from before the certificate.
+			APSV.DataLayer.ClientInvoiceLine.CacheItemList.Clear()
+			APSV.DataLayer.ClientInvoiceLine_AssetActivity.CacheItemList.Clear()
+			APSV.DataLayer.ClientInvoiceLine_ExportList.CacheItemList.Clear()
+			APSV.DataLayer.ClientInvoiceLine_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.ClientInvoiceLine_TonneDestroyed.CacheItemList.Clear()
+			APSV.DataLayer.ClientSIMIMEI.CacheItemList.Clear()
+			APSV.DataLayer.ConsignmentClient_RepatAssetDecisionInProgress.CacheItemList.Clear()
+			' The certificate lists themselves are cleared, so the certificate just produced can
+			' appear in them instead of a list cached before it existed.
+			APSV.DataLayer.DestructionCertificate.CacheItemList.Clear()
+			APSV.DataLayer.DestructionCertificate_AssetList.CacheItemList.Clear()
+			APSV.DataLayer.DestructionCertificate_List.CacheItemList.Clear()
+			APSV.DataLayer.DestructionCertificate_WebList.CacheItemList.Clear()
+			' Dispatch loads, orders and their stock locations are cleared as a group, because a
+			' list cached for one of them can include rows from the others.
+			APSV.DataLayer.DispatchLoad.CacheItemList.Clear()
+			APSV.DataLayer.DispatchLoad_List.CacheItemList.Clear()
+			APSV.DataLayer.DispatchLoad_SimpleList.CacheItemList.Clear()
+			APSV.DataLayer.DispatchOrder_ByDispatchLoadID.CacheItemList.Clear()
+			APSV.DataLayer.DispatchOrder_DispatchList.CacheItemList.Clear()
+			APSV.DataLayer.DispatchOrder_StockCageValidate.CacheItemList.Clear()
+			APSV.DataLayer.DispatchOrderStockLocation_LayerList.CacheItemList.Clear()
+			APSV.DataLayer.DispatchOrderStockLocation_List.CacheItemList.Clear()
+			APSV.DataLayer.DispatchOrderStockLocation_StockCageFullList.CacheItemList.Clear()
+			APSV.DataLayer.DispatchOrderStockLocation_StockCageList.CacheItemList.Clear()
+			' The orphan file list is cleared too, so the next read rebuilds it from current file
+			' links rather than a list cached before the certificate.
+			APSV.DataLayer.FileRef_OrphanList.CacheItemList.Clear()
+			' Movement lists cover check-in, dispatch, stock cage and stocktake views, and all of
+			' them are cleared.
+			APSV.DataLayer.Movement_AssetList.CacheItemList.Clear()
+			APSV.DataLayer.Movement_CheckInMovedFromConveyorList.CacheItemList.Clear()
+			APSV.DataLayer.Movement_CheckInMovedFromConveyorWebList.CacheItemList.Clear()
+			APSV.DataLayer.Movement_DispatchOrderProcessedList.CacheItemList.Clear()
+			APSV.DataLayer.Movement_DispatchOrderProcessedWebList.CacheItemList.Clear()
+			APSV.DataLayer.Movement_DispatchPalletList.CacheItemList.Clear()
+			APSV.DataLayer.Movement_List.CacheItemList.Clear()
+			APSV.DataLayer.Movement_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.Movement_StockCageAssetList.CacheItemList.Clear()
+			APSV.DataLayer.Movement_StocktakeList.CacheItemList.Clear()
+			APSV.DataLayer.PickListItem_DispatchOrderStockLocation.CacheItemList.Clear()
+			APSV.DataLayer.RepatAssetAction_ValidImport.CacheItemList.Clear()
+			' Sales order lists are cleared alongside the line lists below, so order-level views
+			' and line-level views are rebuilt from the same point.
+			APSV.DataLayer.SalesOrder.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrder_Add.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrder_List.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrder_Report.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrder_SalesOrderLoadList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrder_Search.CacheItemList.Clear()
+			' This is the largest group. It covers processing, approval, repatriation, foreign
+			' asset, warranty report and audit trail lists, all keyed on order lines.
+			APSV.DataLayer.SalesOrderLine.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_AdditionalAsset_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_AssetMatchTypeID.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_AssetSerialNoList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_AssetServiceItem.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_AuditTrail.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ByAssetID.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ByDispatchLoadID.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ByDispatchOrderID.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_CheckedInList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_CheckedInWebList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_CheckInChangeList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_CheckInEditor.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ConveyorList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_Destroyed_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_DestructionApprovalList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_DestructionApproved_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_DestructionList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_DispatchApprovalList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_DispatchApproved_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_Dispatched_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ExpectedAsset_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_FailedInWarranty_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_FailedNonWarranty_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_FailedOutWarranty_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_FailedUnknownWarranty_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ForeignAssetActionText.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedSummaryList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionInProgressList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionReviewList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ForeignAssetDispatchDestructionList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ForeignAssetPendingList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ForeignAssetPendingSummaryList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_InvalidServiceContractList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_IsCheckedInServiceContractReq.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_IsCheckedInServiceContractReqSummary.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_LastCheckedIn.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_List.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_MissingFileRefID.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_MoreWorkReq.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_OperativeDestructionList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_OperativeProcessingList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_OperativeSummarySubTotalList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_OperativeSummaryTotalList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_OriginalServiceContractList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ProcessingCheckInPhotoList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ProcessingComplete_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ProcessingDestructionList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ProcessingForeignAssetDecisionList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ProcessingSearch.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ProcessingStocktakeAssetList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ProcessingSummaryList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_QuarantineList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ReceivedAsset_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_RepatAllOwnerEmailList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_RepatAssetActionList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_RepatAssetActionText.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_RepatAssetDecisionInProgressList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_RepatAssetDecisionReviewList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_RepatAssetDispatchDestructionList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_RepatList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_Repatriated_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_RepatriationTransferList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_RepatSummaryList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ServiceContractID.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_ServiceContractTransferList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_SimpleList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_StockLayerStockLocationEditor.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_Stored_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_Summary_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_TriageAsset_ReportList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_UndoDispatchApprovalList.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_Validate.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLine_WebAuditTrail.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderLineFile.CacheItemList.Clear()
+			APSV.DataLayer.SalesOrderTransferLine_List.CacheItemList.Clear()
+			' Service contract lists are cleared together with the line lists that name contracts,
+			' so the two views stay consistent.
+			APSV.DataLayer.ServiceContract.CacheItemList.Clear()
+			APSV.DataLayer.ServiceContract_BySalesOrderID.CacheItemList.Clear()
+			APSV.DataLayer.ServiceContract_List.CacheItemList.Clear()
+			APSV.DataLayer.ServiceContract_SimpleList.CacheItemList.Clear()
+			APSV.DataLayer.SIMIMEI_RecoveryList.CacheItemList.Clear()
+			' Stock location lists cover pallets, cages, layers, handling units and suggestion
+			' lists, and each is cleared.
+			APSV.DataLayer.StockLocation_DeliveryPalletCheckIn.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_DeliveryPalletList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_DispatchLayerList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_DispatchLayerSimpleList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_DispatchPallet.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_DispatchPalletIsCompleteOrClosedList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_DispatchPalletList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_HandlingUnit.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_HandlingUnitList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_ItemList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_ItemReportList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_StockCage.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_StockCageByHandlingUnitList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_StockCageList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_StockCageMixedAssetList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_StockCageSimpleList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_StockLayerList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_StockLayerSimpleList.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_SuggestedDispatchPallet.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_SuggestedStockCageByAssetID.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_SuggestedStockCageCheckIn.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_Summary.CacheItemList.Clear()
+			APSV.DataLayer.StockLocation_Validate.CacheItemList.Clear()
+			' Stocktake lists, including the asset count, are cleared last so a stocktake in
+			' progress recounts against the current data.
+			APSV.DataLayer.StocktakeAsset.CacheItemList.Clear()
+			APSV.DataLayer.StocktakeAsset_FullList.CacheItemList.Clear()
+			APSV.DataLayer.StocktakeAssetAudit.CacheItemList.Clear()
+			APSV.DataLayer.StocktakeStockLocation.CacheItemList.Clear()
+			APSV.DataLayer.StocktakeStockLocation_DispatchPalletList.CacheItemList.Clear()
+			APSV.DataLayer.StocktakeStockLocation_StockCageList.CacheItemList.Clear()
+			APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.CacheItemList.Clear()
+			APSV.DataLayer.UndoRepatAssetAction_ValidImport.CacheItemList.Clear()
+		End Sub
+	End Class
+End Namespace

@@ -1,0 +1,115 @@
+Imports System.Collections.Concurrent
+Imports System.Text
+Imports GALROREN.Common.DAL.Constants.Enums
+Imports GALROREN.Common.DAL.Framework
+Imports GALROREN.Common.Helpers
+Imports Microsoft.Data.SqlClient
+
+Namespace Silos.DispatchOrderImport_DeleteInvalid
+
+    ''' <summary>
+    ''' Runs usp_ProcessDispatchOrderImport_DeleteInvalid and returns its outcome, with the server's
+    ''' informational messages attached.
+    ''' </summary>
+    Public Class API
+
+        Private ReadOnly _appDbCredentials As AppDBCredentials
+        ''' <summary>
+        ''' Filled by Proc_InfoMessage while Execute runs, so one instance should run one Execute at
+        ''' a time.
+        ''' </summary>
+        Private _infoMessage As StringBuilder
+
+        Friend Property CacheItemList As BlockingCollection(Of CacheItem) = New BlockingCollection(Of CacheItem)
+
+        Friend Property CacheName As String = "DispatchOrderImport_DeleteInvalid"
+
+        ''' <summary>
+        ''' True only when exactly one cached item has the ID. None or several give False.
+        ''' </summary>
+        Default Public ReadOnly Property CacheExists(id As Long) As Boolean
+            Get
+                Return CacheItemList.Where(Function(item) item.CacheItemID = id).Count = 1
+            End Get
+        End Property
+
+        Public Sub New(appDbCredentials As AppDBCredentials)
+            _appDbCredentials = appDbCredentials
+        End Sub
+
+        ''' <summary>
+        ''' Errors are caught and passed to Finalise, not rethrown, so callers must check the
+        ''' returned ProcResult.
+        ''' </summary>
+        Public Function Execute(Optional ByVal DispatchOrderID As Integer? = Nothing) As ProcResult
+            Dim retVal As ProcResult
+            Dim _Parameters As New List(Of SqlParameter)
+            Dim cacheKey As String = Nothing
+            APSV.LastActivityDateTime = DateTime.Now
+            Try
+                _Parameters.Add(Helpers.ParameterHelper.CreateParameter("DispatchOrderID", SqlDbType.Int, ParameterDirection.Input, DispatchOrderID))
+
+                retVal = New ProcResult With {
+                    .ProcName = "usp_ProcessDispatchOrderImport_DeleteInvalid",
+                    .RootName = "DispatchOrderImport_DeleteInvalid",
+                    .Parameters = _Parameters,
+                    .ProcType = ProcType.PROCESS
+                }
+
+                APSV.ShowDALHourGlass?.Invoke()
+
+                Dim dbConnection As New Connection
+                Dim sqlCmd As New SqlCommand
+                Dim epoch As Long = DateTime.Now.Ticks
+
+                Try
+                    If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database,
+                                    _appDbCredentials.UserName, _appDbCredentials.Password) Then
+                        Throw New Exception(dbConnection.ConnectionError)
+                    End If
+                    ' Set only after a successful open. A failed open leaves Connection as
+                    ' Nothing, which the Finally block checks.
+                    sqlCmd.Connection = dbConnection.Conn
+                    sqlCmd.CommandType = CommandType.StoredProcedure
+                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20590)
+                    sqlCmd.CommandText = retVal.ProcName
+                    sqlCmd.Parameters.AddRange(_Parameters.ToArray())
+
+                    ' A fresh buffer per run, so messages from an earlier call are not carried
+                    ' into this result.
+                    _infoMessage = New StringBuilder
+                    AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+                    sqlCmd.ExecuteNonQuery()
+
+                    retVal.Finalise(cacheKey, epoch, Nothing, Nothing, Nothing, False)
+                Catch sex As SqlException
+                    retVal.Finalise(cacheKey, epoch, Nothing, Nothing, sex, False)
+                Catch ex As Exception
+                    retVal.Finalise(cacheKey, epoch, Nothing, ex, Nothing, False)
+                Finally
+                    retVal.Information = _infoMessage
+                    If sqlCmd.Connection IsNot Nothing Then
+                        RemoveHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+                    End If
+
+                    ' Inside Finally, so cached lists are cleared even when the procedure fails.
+                    CacheExpiry.ExpireProcessRelatedCache()
+
+                    If dbConnection IsNot Nothing Then dbConnection.CloseConn()
+                    dbConnection.Dispose()
+                End Try
+            Finally
+                ' The outer Finally hides the hourglass even if the inner block throws.
+                APSV.HideDALHourGlass?.Invoke()
+            End Try
+
+            Return retVal
+        End Function
+
+        Private Sub Proc_InfoMessage(sender As Object, e As SqlInfoMessageEventArgs)
+            _infoMessage.AppendLine(e.Message)
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,8 @@
+Namespace Silos.DispatchOrderStatus
+  ''' <summary>
+  ''' Has no members. Expiry is read from each entry's ExpiryDateTime.
+  ''' </summary>
+  Public Class CacheExpiry
+
+  End Class
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Silos.DispatchOrder_ValidImport
+
+Public Class CacheExpiry
+
+End Class
+
+End Namespace

@@ -1,0 +1,8 @@
+Namespace Silos.FailureCategory_ByServiceItem
+''' <summary>
+''' Declares no members. Expiry checks use each item's ExpiryDateTime.
+''' </summary>
+Public Class CacheExpiry
+End Class
+
+End Namespace

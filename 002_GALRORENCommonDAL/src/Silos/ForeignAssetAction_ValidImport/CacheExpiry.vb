@@ -1,0 +1,8 @@
+Namespace Silos.ForeignAssetAction_ValidImport
+''' <summary>
+''' Has no members; expiry is read from each cached item's ExpiryDateTime.
+''' </summary>
+Public Class CacheExpiry
+
+End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace Silos.InvoiceLineType_SimpleList
+Public Class CacheExpiry
+End Class
+End Namespace

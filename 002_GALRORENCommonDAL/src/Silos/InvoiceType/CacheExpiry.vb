@@ -1,0 +1,4 @@
+Namespace Silos.InvoiceType
+Public Class CacheExpiry
+End Class
+End Namespace

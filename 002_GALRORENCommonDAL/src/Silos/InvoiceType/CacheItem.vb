@@ -1,0 +1,85 @@
+Imports Microsoft.Data.SqlClient
+Imports GALROREN.Common.DAL.Helpers
+
+Namespace Silos.InvoiceType
+Public Class CacheItem
+Inherits DAL.Framework.CacheItem
+
+#Region "Properties"
+  Public Property IsDebitOrCredit As Boolean
+  Public Property IsNotDebitOrCredit As Boolean
+#End Region
+
+#Region "Query Properties"
+  Public ReadOnly Property SQLParameters As List(Of SqlParameter)
+    Get
+      Return New List(Of SqlParameter) From {ParameterHelper.CreateParameter("IsDebitOrCredit", SqlDbType.Bit, ParameterDirection.Input, IsDebitOrCredit), ParameterHelper.CreateParameter("IsNotDebitOrCredit", SqlDbType.Bit, ParameterDirection.Input, IsNotDebitOrCredit)}
+    End Get
+  End Property
+
+  Public ReadOnly Property LinqParameters As List(Of SqlParameter)
+    Get
+      Dim parameters As New List(Of SqlParameter)
+      parameters.AddRange(SQLParameters)
+      Return parameters
+    End Get
+  End Property
+#End Region
+
+#Region "Constructors"
+  Public Sub New()
+  End Sub
+
+  Public Sub New(ByVal IsDebitOrCredit As Boolean, ByVal IsNotDebitOrCredit As Boolean)
+    Me.IsDebitOrCredit = IsDebitOrCredit
+    Me.IsNotDebitOrCredit = IsNotDebitOrCredit
+  End Sub
+#End Region
+
+#Region "Linq"
+  Public Function ApplyLinq(ByVal IsDebitOrCredit As Boolean, ByVal IsNotDebitOrCredit As Boolean) As CacheItem
+    Dim newItem As New CacheItem(
+                             Me.IsDebitOrCredit,
+                             Me.IsNotDebitOrCredit
+      ) With {
+      .IsDebitOrCredit = IsDebitOrCredit,
+      .IsNotDebitOrCredit = IsNotDebitOrCredit
+      }
+
+    'Copy all other properties
+    newItem.CacheItemID = Me.CacheItemID
+    newItem.CacheExpiryMins = Me.CacheExpiryMins
+    newItem.ExpiryDateTime = Me.ExpiryDateTime
+    newItem.ProcName = Me.ProcName
+    newItem.RootName = Me.RootName
+    newItem.RootDisplayName = Me.RootDisplayName
+    newItem.IsMaxRows = Me.IsMaxRows
+
+    If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
+      Dim linqData As IEnumerable(Of DataRow) = Nothing
+      Try
+        linqData = (From row In Me.MasterData
+                   Where
+          (If(newItem.IsDebitOrCredit, False, True) OrElse (newItem.IsDebitOrCredit AndAlso row.Field(Of Boolean)(Fields.ISDEBITORCREDIT))) AndAlso
+          (If(newItem.IsNotDebitOrCredit, False, True) OrElse (newItem.IsNotDebitOrCredit AndAlso row.Field(Of Boolean)(Fields.ISNOTDEBITORCREDIT)))
+                   Select row)
+      Catch ex As Exception
+        Throw New Exception("Linq filtering exception for InvoiceType", ex)
+      End Try
+
+      If linqData IsNot Nothing AndAlso linqData.Count > 0 Then
+        newItem.MasterData = linqData.CopyToDataTable
+      Else
+        'Return empty table
+        newItem.MasterData = Me.MasterData.Clone
+      End If
+    Else
+      newItem.MasterData = Me.MasterData.Copy
+    End If
+
+    Return newItem
+  End Function
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Silos.Manufacturer_ByAssetModel
+''' <summary>
+''' Declares no members and no behaviour of its own.
+''' </summary>
+Public Class CacheExpiry
+End Class
+End Namespace

@@ -1,0 +1,10 @@
+Namespace Silos.Manufacturer_ByAssetModel
+Public Module Fields
+    ''' <summary>
+    ''' Name constants for this silo, each value equal to its field name.
+    ''' </summary>
+    Public ASSETMODELID As String = "ASSETMODELID"
+    Public MANUFACTURERID As String = "MANUFACTURERID"
+    Public MANUFACTURERNAME As String = "MANUFACTURERNAME"
+End Module
+End Namespace

@@ -1,0 +1,5 @@
+Namespace Silos.Permissions_Web
+Public Class CacheExpiry
+
+End Class
+End Namespace

@@ -1,0 +1,141 @@
+Imports GALROREN.Common.DAL.Framework
+Imports GALROREN.Common.Helpers
+
+Namespace Silos.PickListItem_DispatchOrderStockLocation
+	''' <summary>
+	''' Reads dispatch-order stock location data by stock location name and caches each result until
+	''' its expiry time.
+	''' </summary>
+	Public Class API
+		Private ReadOnly _appDbCredentials As AppDBCredentials
+		Friend Property CacheItemList As New Concurrent.BlockingCollection(Of CacheItem)
+		Friend Property CacheName As String = "PickListItem_DispatchOrderStockLocation"
+		Default Public ReadOnly Property CacheExists(id As Long) As Boolean
+			Get
+				Return CacheItemList.Where(Function(item) item.CacheItemID = id).Count = 1
+			End Get
+		End Property
+		Public Sub New(ByVal appDBCredentials As AppDBCredentials)				'  The class constructor.
+			With Me
+				._appDbCredentials = appDBCredentials
+			End With
+		End Sub
+		''' <summary>
+		''' Returns a matching cached entry, otherwise queries the database. Failures come back on
+		''' the item with Success False rather than being thrown.
+		''' </summary>
+		Public Function [Get](Optional ByVal ItemStockLocationName As String = Nothing) As CacheItem
+			Dim lCacheItem As New CacheItem(ItemStockLocationName) With {
+			  .ProcName = "usp_GetPickListItem_DispatchOrderStockLocation",
+			  .RootName = "PickListItem_DispatchOrderStockLocation",
+			  .RootDisplayName = "PickListItem_DispatchOrderStockLocation"
+			}
+			Dim lStart As Long
+			Dim lMsg As String = Nothing
+			APSV.LastActivityDateTime = Date.Now
+			Try
+				'************** Process cache expiry checks and operations.
+				With CacheItemList
+					' Expired entries are removed first so the search below can never match them.
+					For Each lItem As CacheItem In .Where(Function(item) item.ExpiryDateTime <= Date.Now)
+						CacheItemList.TryTake(lItem)
+					Next
+				End With
+				'************** Attempt to retrieve the required cache item and if found then cache still exists. 
+				For Each lItem As CacheItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)
+					' A truncated entry holds only the first MaxRows rows, so it is reused only
+					' for exactly the same criteria.
+					If lItem.IsMaxRows Then
+						'If IsMaxRows Then ONLY return items where the ExactMatch to Criteria
+						If GeneralHelpers.ExactMatch(lItem.ItemStockLocationName, ItemStockLocationName) = False Then
+							Continue For
+						Else
+							lCacheItem = lItem
+							Exit For
+						End If
+					Else
+						' VB string equality treats Nothing and an empty string as equal here.
+						If lItem.ItemStockLocationName = ItemStockLocationName Then
+							lCacheItem = lItem
+							Exit For
+						End If
+					End If
+				Next
+				'************** If the cache item does not exist then retrieve the item from the database
+				If lCacheItem.MasterData Is Nothing Then
+#Region " Set Cache Item ID And Get QueryTimeout, CacheExpiryMins and MaxRows from Config "
+					' The tick count becomes the ID checked by CacheExists. The same key is passed
+					' to the timeout, expiry and row limit lookups.
+					lCacheItem.CacheItemID = Date.Now.Ticks
+					lCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20797)
+					lCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20797)
+					lCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20797)
+#End Region
+					Dim lDBConn As New Framework.Connection()
+					Dim lDBCmd As Microsoft.Data.SqlClient.SqlCommand
+					Dim lDataAdapter As New Microsoft.Data.SqlClient.SqlDataAdapter
+					Dim lDataTable As New DataTable
+					lStart = Date.Now.Ticks
+#Region " Add Parameters "
+					'pattern exists to handle unknown required parameters in case one is added.	
+					lCacheItem.Parameters = lCacheItem.SQLParameters
+#End Region
+					Try
+						APSV.ShowDALHourGlass?.Invoke()					'Execute Stored Procedure
+						If Not lDBConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
+							Throw New Exception(lDBConn.ConnectionError)
+						Else
+							lDBCmd = New Microsoft.Data.SqlClient.SqlCommand() With {
+							  .Connection = lDBConn.Conn,
+							  .CommandType = CommandType.StoredProcedure,
+							  .CommandTimeout = lCacheItem.QueryTimeout,
+							  .CommandText = lCacheItem.ProcName
+							}
+							' Uses a freshly built list because a SqlParameter can belong to only
+							' one command's parameter collection.
+							lDBCmd.Parameters.AddRange(lCacheItem.SQLParameters.ToArray)
+
+							lDataAdapter.SelectCommand = lDBCmd
+							lDataTable.BeginLoadData()
+							lDataAdapter.Fill(lDataTable)
+							lDataTable.EndLoadData()
+							'
+							Dim lRowsFetched As Integer = lDataTable.Rows.Count
+							' For example, with MaxRows 500 and 620 rows fetched, the first 500
+							' rows are kept and IsMaxRows is set. A Nothing MaxRows makes this
+							' test false, so nothing is trimmed.
+							If lRowsFetched > lCacheItem.MaxRows Then
+								lCacheItem.IsMaxRows = True
+								' MaxRows has been reached so trim the collection to the value of MaxRows
+								lDataTable = lDataTable.AsEnumerable.Take(lCacheItem.MaxRows.Value).CopyToDataTable
+							End If
+							lCacheItem.MasterData = lDataTable
+							' Only reached after a successful fill, so failed loads never enter
+							' the cache.
+							CacheItemList.Add(lCacheItem)
+							lCacheItem.Finalise(lMsg, lStart)
+						End If
+					Catch oException As Microsoft.Data.SqlClient.SqlException
+						lCacheItem.Finalise(lMsg, lStart, sqlException:=oException)
+					Catch ex As Exception
+						lCacheItem.Finalise(lMsg, lStart, generalException:=ex)
+					Finally
+						If lDBConn IsNot Nothing Then lDBConn.CloseConn()
+						lDBConn.Dispose()
+						lDataAdapter.Dispose()
+					End Try
+					' A failed load returns here without the max-rows callback.
+					If lCacheItem.Success = False Then Return lCacheItem
+				End If
+				If lCacheItem.IsMaxRows Then
+					' Lets the host react to truncated results, for cache hits as well as fresh
+					' loads.
+					APSV.HandleDALIsMaxRows?.Invoke(lCacheItem)
+				End If
+				Return lCacheItem
+			Finally
+				APSV.HideDALHourGlass?.Invoke()
+			End Try
+		End Function
+	End Class
+End Namespace

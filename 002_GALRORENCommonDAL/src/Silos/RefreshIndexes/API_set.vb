@@ -1,0 +1,124 @@
+Imports GALROREN.Common.DAL.Framework
+Imports System.Collections.Concurrent
+Imports GALROREN.Common.DAL.Constants
+Imports GALROREN.Common.DAL.Helpers
+Imports Microsoft.Data.SqlClient
+Imports System.Text
+Imports GALROREN.Common.Helpers
+
+Namespace Silos.RefreshIndexes
+    ''' <summary>
+    ''' Runs usp_Admin_ProcessRefreshIndexes with no parameters. Failures are not thrown to the
+    ''' caller but recorded in the returned ProcResult through Finalise.
+    ''' </summary>
+    Public Class API
+        Private ReadOnly _appDbCredentials As AppDBCredentials
+        Private _infoMessage As StringBuilder
+        Friend Property CacheItemList As BlockingCollection(Of CacheItem)
+        Friend Property CacheName As String = "RefreshIndexes"
+
+#Region "Properties"
+        ''' <summary>
+        ''' True only when exactly one item has the ID; duplicates give False.
+        ''' </summary>
+        Public ReadOnly Property CacheExists(ByVal id As Long) As Boolean
+            Get
+                Return (From item As CacheItem In Me.CacheItemList Where item.CacheItemID = id).Count = 1
+            End Get
+        End Property
+
+        Public Sub New(ByVal appDbCredentials As AppDBCredentials)
+            CacheItemList = New BlockingCollection(Of CacheItem)
+            _appDbCredentials = appDbCredentials
+        End Sub
+
+#End Region
+
+        ''' <summary>
+        ''' When OverrideQueryTimeout is Nothing, the timeout comes from the data layer setting.
+        ''' </summary>
+        Public Function Execute(Optional ByVal OverrideQueryTimeout? As Integer = Nothing) As ProcResult
+            Dim ResultDataSet As New ProcResult
+            Dim parameters As New List(Of SqlParameter)
+            Dim _CacheItemID As String = Nothing
+            APSV.LastActivityDateTime = DateTime.Now
+
+            Try
+                With ResultDataSet
+                    .ProcName = "usp_Admin_ProcessRefreshIndexes"
+                    .RootName = "RefreshIndexes"
+                    .Parameters = parameters
+                    .ProcType = Enums.ProcType.PROCESS
+                End With
+
+
+                APSV.ShowDALHourGlass?.Invoke()
+
+
+                Dim conn As New Connection
+                Dim cmd As New SqlCommand
+                Dim startAddTicks As Long = DateTime.Now.Ticks
+
+                Try
+                    Dim connOK As Boolean = conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password)
+
+                    If Not connOK Then
+                        Throw New Exception(conn.ConnectionError)
+                    End If
+
+                    cmd.Connection = conn.Conn
+                    cmd.CommandType = CommandType.StoredProcedure
+                    cmd.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(16047), OverrideQueryTimeout)
+                    cmd.CommandText = ResultDataSet.ProcName
+                    cmd.Parameters.AddRange(parameters.ToArray())
+                    ' Instance field reset on each call, so one instance should run only one
+                    ' Execute at a time.
+                    _infoMessage = New StringBuilder
+                    ' Attached before ExecuteNonQuery so messages the procedure prints are
+                    ' collected while it runs.
+                    AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+                    cmd.ExecuteNonQuery()
+
+                    ResultDataSet.Finalise(_CacheItemID, startAddTicks, Nothing, Nothing, Nothing, False)
+
+                Catch sqlex As SqlException
+                    ResultDataSet.Finalise(_CacheItemID, startAddTicks, Nothing, Nothing, sqlex, False)
+
+                Catch ex As Exception
+                    ResultDataSet.Finalise(_CacheItemID, startAddTicks, Nothing, ex, Nothing, False)
+
+                Finally
+                    ' Set in Finally so messages gathered before an error still reach the caller.
+                    ResultDataSet.Information = _infoMessage
+                    ' Connection is still Nothing when opening fails before it is assigned.
+                    If Not cmd.Connection Is Nothing Then RemoveHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+
+                    ' Moved here to overcome potential SQLException
+                    CacheExpiry.ExpireProcessRelatedCache()
+
+                    If Not conn Is Nothing Then conn.CloseConn()
+                    conn.Dispose()
+                End Try
+
+            Finally
+                ' The outer Finally hides the hourglass even when closing or disposing the
+                ' connection throws.
+                APSV.HideDALHourGlass?.Invoke()
+            End Try
+
+            Return ResultDataSet
+        End Function
+
+        Private Sub Proc_InfoMessage(sender As Object, e As SqlInfoMessageEventArgs)
+            _infoMessage.AppendLine(e.Message)
+        End Sub
+
+    End Class
+
+    Public Class CacheExpiry
+        Public Shared Sub ExpireProcessRelatedCache()
+
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,10 @@
+Namespace Silos.RemoteServerType
+
+''' <summary>
+''' Declares no members in this namespace.
+''' </summary>
+Public Class CacheExpiry
+
+End Class
+
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Silos.RepatAssetAllOwner_RecipientList
+''' <summary>
+''' Has no members; expiry is held on each CacheItem instead.
+''' </summary>
+Public Class CacheExpiry
+End Class
+End Namespace

@@ -1,0 +1,5 @@
+Namespace Silos.ReturnReason
+Partial Public Class CacheExpiry
+
+End Class
+End Namespace

@@ -1,0 +1,10 @@
+Namespace Silos.RowSecurity
+    Public Class CacheExpiry
+
+#Region "Methods"
+
+
+#End Region
+
+    End Class
+End Namespace

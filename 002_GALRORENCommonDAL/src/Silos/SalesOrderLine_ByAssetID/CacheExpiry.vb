@@ -1,0 +1,8 @@
+Namespace Silos.SalesOrderLine_ByAssetID
+    ''' <summary>
+    ''' Declares no members, so it holds no state or behaviour.
+    ''' </summary>
+    Public Class CacheExpiry
+
+    End Class
+End Namespace

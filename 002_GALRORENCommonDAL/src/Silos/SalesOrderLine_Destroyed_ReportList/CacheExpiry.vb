@@ -1,0 +1,5 @@
+Namespace Silos.SalesOrderLine_Destroyed_ReportList
+	Public Class CacheExpiry
+
+	End Class
+End Namespace

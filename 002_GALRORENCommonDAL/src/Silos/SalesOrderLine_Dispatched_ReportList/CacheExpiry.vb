@@ -1,0 +1,8 @@
+Namespace Silos.SalesOrderLine_Dispatched_ReportList
+''' <summary>
+''' Has no members; expiry minutes are read through GetCacheExpiryMins in API.Get.
+''' </summary>
+Public Class CacheExpiry
+
+End Class
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Silos.SalesOrderLine_FailedOutWarranty_ReportList
+''' <summary>
+''' Declares no members; expiry is checked in API.Get through ExpiryDateTime.
+''' </summary>
+Public Class CacheExpiry
+End Class
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Silos.SalesOrderLine_ForeignAssetActionText
+''' <summary>
+''' Declares no members; expiry is checked against ExpiryDateTime inside API.Get.
+''' </summary>
+Public Class CacheExpiry
+End Class
+End Namespace

@@ -1,0 +1,31 @@
+Namespace Silos.SalesOrderLine_OperativeDestructionList
+
+	''' <summary>
+	''' Column names for the destruction list rows held in CacheItem.MasterData. Each value is
+	''' spelled exactly like its member name.
+	''' </summary>
+	Public Module Fields
+
+		Public ASSETID As String = "ASSETID"
+		Public ASSETMODELNAME As String = "ASSETMODELNAME"
+		Public ASSETSERIALNO As String = "ASSETSERIALNO"
+		Public ASSETSTATUSNAME As String = "ASSETSTATUSNAME"
+		Public ASSETTYPENAME As String = "ASSETTYPENAME"
+		Public BADGECLIENTNAME As String = "BADGECLIENTNAME"
+		Public CONSIGNMENTCLIENTID As String = "CONSIGNMENTCLIENTID"
+		Public DESTROYEDTEXT As String = "DESTROYEDTEXT"
+		Public ISDESTROYED As String = "ISDESTROYED"
+		Public LABELCLIENTNAME As String = "LABELCLIENTNAME"
+		Public MANUFACTURERNAME As String = "MANUFACTURERNAME"
+		Public OWNERCLIENTNAME As String = "OWNERCLIENTNAME"
+		Public SALESORDERID As String = "SALESORDERID"
+		Public SALESORDERLINEID As String = "SALESORDERLINEID"
+		Public SERVICECONTRACTNAME As String = "SERVICECONTRACTNAME"
+		Public TRAFFICLIGHTID As String = "TRAFFICLIGHTID"
+		Public WEIGHBRIDGETICKETNAME As String = "WEIGHBRIDGETICKETNAME"
+		Public STOCKCAGESTOCKLOCATIONNAME As String = "STOCKCAGESTOCKLOCATIONNAME"
+		Public STOCKLAYERSTOCKLOCATIONFULLNAME As String = "STOCKLAYERSTOCKLOCATIONFULLNAME"
+
+	End Module
+
+End Namespace

@@ -1,0 +1,10 @@
+Imports Microsoft.Data.SqlClient
+
+Namespace Silos.SalesOrderLine_ProcessingStocktakeAssetList
+''' <summary>
+''' Declares no members and adds only a type name to this namespace.
+''' </summary>
+Public Class CacheExpiry
+
+End Class
+End Namespace

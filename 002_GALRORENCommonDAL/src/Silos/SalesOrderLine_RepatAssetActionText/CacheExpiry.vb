@@ -1,0 +1,7 @@
+Namespace Silos.SalesOrderLine_RepatAssetActionText
+''' <summary>
+''' Declares no members. Expiry is set through CacheExpiryMins on the cache item.
+''' </summary>
+Public Class CacheExpiry
+End Class
+End Namespace

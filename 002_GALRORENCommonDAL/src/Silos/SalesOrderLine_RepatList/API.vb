@@ -1,0 +1,187 @@
+Imports System
+Imports System.Linq
+Imports System.Data
+Imports Microsoft.Data.SqlClient
+Imports GALROREN.Common.DAL.Framework
+Imports GALROREN.Common.Helpers
+
+Namespace Silos.SalesOrderLine_RepatList
+''' <summary>
+''' Keeps one in-memory cache of loaded results for each instance. Entries expire, and each result
+''' handed back is filtered by the same criteria as the request.
+''' </summary>
+Public Class API
+    Friend Property CacheItemList As System.Collections.Concurrent.BlockingCollection(Of CacheItem) = New System.Collections.Concurrent.BlockingCollection(Of CacheItem)
+    Friend Property CacheName As String = "SalesOrderLine_RepatList"
+
+    Private ReadOnly _appDbCredentials As AppDBCredentials
+
+    Public Sub New(ByVal appDbCredentials As AppDBCredentials)
+        _appDbCredentials = appDbCredentials
+    End Sub
+
+    Default Public ReadOnly Property CacheExists(id As Long) As Boolean
+        Get
+            Return (From item As CacheItem In CacheItemList Where item.CacheItemID = id).Count = 1
+        End Get
+    End Property
+
+    Public Function [Get](Optional ByVal AssetSerialNo As String = Nothing, Optional ByVal AssetTypeID As Integer? = Nothing, Optional ByVal CompositeOwnerClientID As Integer? = Nothing, Optional ByVal LocationID As Integer? = Nothing, Optional ByVal RepatAssetStatusID As Integer? = Nothing, Optional ByVal SalesOrderID As Integer? = Nothing, Optional ByVal ConsignmentClientID As Integer? = Nothing, Optional ByVal ModelGroupID As Integer? = Nothing, Optional ByVal ReturnReasonID As Integer? = Nothing, Optional ByVal DestructionApprovedFromDate As Date? = Nothing, Optional ByVal DestructionApprovedToDate As Date? = Nothing) As CacheItem
+
+        Dim ReturnValue As New CacheItem(AssetSerialNo, AssetTypeID, CompositeOwnerClientID, LocationID, RepatAssetStatusID, SalesOrderID, ConsignmentClientID, ModelGroupID, ReturnReasonID, DestructionApprovedFromDate, DestructionApprovedToDate)
+        ReturnValue.ProcName = "usp_GetSalesOrderLine_RepatList"
+        ReturnValue.RootName = "SalesOrderLine_RepatList"
+        ReturnValue.RootDisplayName = "SalesOrderLine_RepatList"
+        Dim ee As String = Nothing
+        APSV.LastActivityDateTime = Now
+
+        Try
+
+            ' The expired entries are copied to a list before the loop, so the collection is not
+            ' enumerated while items are taken from it.
+            For Each item As CacheItem In (From ci As CacheItem In CacheItemList Where ci.ExpiryDateTime <= Now).ToList()
+                CacheItemList.TryTake(item)
+            Next
+
+            ' The entry with the latest expiry is checked first, so the most recent load that
+            ' matches is used.
+            For Each item As CacheItem In From ci In CacheItemList Order By ci.ExpiryDateTime Descending
+
+                ' A truncated entry lacks rows past MaxRows, so it is reused only when every
+                ' filter, including both dates, equals the request.
+                If item.IsMaxRows Then
+                    If ExactMatch(item.AssetSerialNo, AssetSerialNo) AndAlso
+                       ExactMatch(item.AssetTypeID, AssetTypeID) AndAlso
+                       ExactMatch(item.CompositeOwnerClientID, CompositeOwnerClientID) AndAlso
+                       ExactMatch(item.LocationID, LocationID) AndAlso
+                       ExactMatch(item.RepatAssetStatusID, RepatAssetStatusID) AndAlso
+                       ExactMatch(item.SalesOrderID, SalesOrderID) AndAlso
+                       ExactMatch(item.ConsignmentClientID, ConsignmentClientID) AndAlso
+                       ExactMatch(item.ModelGroupID, ModelGroupID) AndAlso
+                       ExactMatch(item.ReturnReasonID, ReturnReasonID) AndAlso
+                       ExactMatch(item.DestructionApprovedFromDate, DestructionApprovedFromDate) AndAlso
+                       ExactMatch(item.DestructionApprovedToDate, DestructionApprovedToDate) Then
+                        ReturnValue = item : Exit For
+                    End If
+
+                Else
+                    ' In an untruncated entry, a filter that was Nothing at load time returned
+                    ' rows for every value, so it can serve a narrower request that ApplyLinq then
+                    ' filters. For example, an entry loaded with only LocationID 5 can answer
+                    ' LocationID 5 with SalesOrderID 12.
+                    If item.AssetSerialNo Is Nothing OrElse ExactMatch(item.AssetSerialNo, AssetSerialNo) Then
+                       If item.AssetTypeID Is Nothing OrElse ExactMatch(item.AssetTypeID, AssetTypeID) Then
+                          If item.CompositeOwnerClientID Is Nothing OrElse ExactMatch(item.CompositeOwnerClientID, CompositeOwnerClientID) Then
+                             If item.LocationID Is Nothing OrElse ExactMatch(item.LocationID, LocationID) Then
+                                If item.RepatAssetStatusID Is Nothing OrElse ExactMatch(item.RepatAssetStatusID, RepatAssetStatusID) Then
+                                   If item.SalesOrderID Is Nothing OrElse ExactMatch(item.SalesOrderID, SalesOrderID) Then
+                                      If item.ConsignmentClientID Is Nothing OrElse ExactMatch(item.ConsignmentClientID, ConsignmentClientID) Then
+                                         If item.ModelGroupID Is Nothing OrElse ExactMatch(item.ModelGroupID, ModelGroupID) Then
+                                            If item.ReturnReasonID Is Nothing OrElse ExactMatch(item.ReturnReasonID, ReturnReasonID) Then
+                                               ' The date bounds have no Nothing wildcard and must
+                                               ' match exactly, because ApplyLinq is not given the
+                                               ' dates and cannot narrow by them.
+                                               If ExactMatch(item.DestructionApprovedFromDate, DestructionApprovedFromDate) AndAlso
+                                                  ExactMatch(item.DestructionApprovedToDate, DestructionApprovedToDate) Then
+                                                  ReturnValue = item : Exit For
+                                               End If
+                                            End If
+                                         End If
+                                      End If
+                                   End If
+                                End If
+                             End If
+                          End If
+                       End If
+                    End If
+
+                End If
+
+            Next
+
+            ' MasterData is still Nothing only when no cached entry matched, so the data must be
+            ' loaded from the database.
+            If ReturnValue.MasterData Is Nothing Then
+
+                ReturnValue.CacheItemID = Now.Ticks
+                ' The same key is passed to all three settings lookups.
+                ReturnValue.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20384)
+                ReturnValue.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20384)
+                ReturnValue.MaxRows = APSV.DataLayer.GetMaxRows(20384)
+
+                Dim dbConnection As New Connection
+
+                Dim cmd As SqlCommand
+                Dim da As New SqlDataAdapter
+                Dim dt As New DataTable
+                Dim ProfileID As Long = Now.Ticks
+
+                ReturnValue.Parameters = ReturnValue.SQLParameters
+
+                Try
+
+                    APSV.ShowDALHourGlass?.Invoke()
+
+                    ' OpenConn reports failure by returning False. The thrown exception is caught
+                    ' below and recorded through Finalise.
+                    If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbConnection.ConnectionError)
+                    cmd = New SqlCommand() With {.Connection = dbConnection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = ReturnValue.QueryTimeout, .CommandText = ReturnValue.ProcName}
+                    cmd.Parameters.AddRange(ReturnValue.SQLParameters.ToArray())
+
+                    da.SelectCommand = cmd
+
+                    dt.BeginLoadData()
+                    da.Fill(dt)
+                    dt.EndLoadData()
+
+                    Dim CachedRowCount As Integer = dt.Rows.Count
+
+                    ' For example, with MaxRows 500 and 620 rows returned, only the first 500 are
+                    ' kept and IsMaxRows is set. Take needs an Integer, hence the CType.
+                    If CachedRowCount > ReturnValue.MaxRows Then
+
+                        ReturnValue.IsMaxRows = True
+
+                        dt = (From row As DataRow In dt).Take(CType(ReturnValue.MaxRows, Integer)).CopyToDataTable
+                    End If
+
+                    ReturnValue.MasterData = dt
+                    ' Only a completed, possibly truncated load is cached. A failed load never
+                    ' reaches this line.
+                    CacheItemList.Add(ReturnValue)
+
+                    ReturnValue.Finalise(ee, ProfileID)
+
+                Catch sqEx As SqlException
+                    ReturnValue.Finalise(ee, ProfileID, Nothing, Nothing, sqEx)
+
+                Catch ex As Exception
+                    ReturnValue.Finalise(ee, ProfileID, Nothing, ex, Nothing)
+
+                Finally
+                    dbConnection?.CloseConn()
+                    dbConnection.Dispose()
+                    da.Dispose()
+                End Try
+
+                ' A failed load is returned unfiltered, carrying its error state, and skips
+                ' ApplyLinq.
+                If Not ReturnValue.Success Then Return ReturnValue
+            End If
+
+            ' This also runs for a truncated entry found in the cache, not only for a fresh load.
+            If ReturnValue.IsMaxRows Then APSV.HandleDALIsMaxRows?.Invoke(ReturnValue)
+
+            ' The two date bounds are not passed here, because cache matching already required
+            ' them to be equal.
+            Return ReturnValue.ApplyLinq(AssetSerialNo, AssetTypeID, CompositeOwnerClientID, LocationID, RepatAssetStatusID, SalesOrderID, ConsignmentClientID, ModelGroupID, ReturnReasonID)
+
+        Finally
+            ' Runs on every path, including cache hits where the hourglass was never shown.
+            APSV.HideDALHourGlass?.Invoke()
+        End Try
+
+    End Function
+
+End Class
+End Namespace

@@ -1,0 +1,96 @@
+Imports GALROREN.Common.Constants
+Imports Microsoft.Data
+
+Namespace Silos.SalesOrderTransferLine_AddAllRepatriation
+
+''' <summary>
+''' Runs usp_ProcessSalesOrderTransferLine_AddAllRepatriation, which takes no parameters. The
+''' outcome comes back in a ProcResult rather than as a thrown exception.
+''' </summary>
+Public Class API
+
+#Region " Constructor + Private Vars"
+  Private ReadOnly _appDbCredentials As Framework.AppDBCredentials
+  Private _infoMessage As Text.StringBuilder
+
+  Public Sub New(ByVal appDbCredentials As Framework.AppDBCredentials)
+    _appDbCredentials = appDbCredentials
+  End Sub
+#End Region
+
+  Friend Property CacheItemList As New Collections.Concurrent.BlockingCollection(Of Framework.CacheItem)
+  Friend Property CacheName As String = "SalesOrderTransferLine_AddAllRepatriation"
+
+  ''' <summary>
+  ''' True only when exactly one cached item has this id. No match and a duplicate id both give
+  ''' False.
+  ''' </summary>
+  Default Public ReadOnly Property CacheExists(ByVal id As Long) As Boolean
+    Get
+      Return CacheItemList.Where(Function(item) item.CacheItemID = id).Count = 1
+    End Get
+  End Property
+
+  Public Function Execute(
+)As Framework.ProcResult
+    Dim proc As Framework.ProcResult
+    Dim params As New List(Of SqlClient.SqlParameter)
+    Dim processName As String = Nothing
+    Helpers.APSV.LastActivityDateTime = DateTime.Now
+
+    Try
+
+      Dim procName As String = "usp_ProcessSalesOrderTransferLine_AddAllRepatriation"
+      proc = New Framework.ProcResult With {.ProcName = procName, .RootName = "SalesOrderTransferLine_AddAllRepatriation", .Parameters = params, .ProcType = Constants.Enums.ProcType.PROCESS}
+      Helpers.APSV.ShowDALHourGlass?.Invoke()
+      Using connection As New DAL.Framework.Connection
+        Dim command As New SqlClient.SqlCommand
+        ' Taken before the connection opens, so the recorded time includes connecting. Ticks are
+        ' 100 ns, so 10,000,000 ticks is one second.
+        Dim executeStart As Long = DateTime.Now.Ticks
+        Try
+          If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
+            Throw New Exception(connection.ConnectionError)
+          End If
+          command.Connection = connection.Conn
+          command.CommandType = CommandType.StoredProcedure
+          ' The same number goes to GetQueryTimeout and DBWebCacheExpiry.Save, so change both
+          ' together.
+          command.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(18753)
+          command.CommandText = proc.ProcName
+          command.Parameters.AddRange(params.ToArray)
+          _infoMessage = New System.Text.StringBuilder()
+          AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
+          command.ExecuteNonQuery()
+          If Not Helpers.APSV.IsWeb Then
+            Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(18753)
+          End If
+          proc.Finalise(processName, executeStart, Nothing, Nothing, Nothing, False)
+        Catch ex As SqlClient.SqlException
+          proc.Finalise(processName, executeStart, Nothing, Nothing, ex, False)
+        Catch ex As Exception
+          proc.Finalise(processName, executeStart, Nothing, ex, Nothing, False)
+        Finally
+          proc.Information = _infoMessage
+          If command.Connection IsNot Nothing Then
+            RemoveHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
+          End If
+          ' This also runs when the procedure fails, so related lookups are cleared either way.
+          CacheExpiry.ExpireProcessRelatedCache()
+          If connection IsNot Nothing Then connection.CloseConn()
+        End Try
+      End Using
+
+      Return proc
+
+    Finally
+      Helpers.APSV.HideDALHourGlass?.Invoke()
+    End Try
+
+  End Function
+
+  Private Sub Proc_InfoMessage(ByVal sender As Object, ByVal e As SqlClient.SqlInfoMessageEventArgs)
+    _infoMessage.AppendLine(e.Message)
+  End Sub
+End Class
+End Namespace

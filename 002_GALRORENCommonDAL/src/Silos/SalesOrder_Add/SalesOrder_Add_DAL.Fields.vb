@@ -1,0 +1,31 @@
+Namespace Silos.SalesOrder_Add
+
+  ''' <summary>
+  ''' This is a smaller list of names used for new-order defaults. Strings shared with
+  ''' SalesOrder.Fields are copies, so a change to one module must be made in both.
+  ''' </summary>
+  Public Module Fields
+    Public CLIENTINVOICEGROUPID As String = "CLIENTINVOICEGROUPID"
+    Public CLIENTINVOICEGROUPTYPEID As String = "CLIENTINVOICEGROUPTYPEID"
+    Public COLLECTIONADDRESSID As String = "COLLECTIONADDRESSID"
+    Public CONSIGNMENTCLIENTID As String = "CONSIGNMENTCLIENTID"
+    Public CONSIGNMENTCLIENTNAME As String = "CONSIGNMENTCLIENTNAME"
+    Public EXPECTEDPALLETCOUNT As String = "EXPECTEDPALLETCOUNT"
+    Public ISCHARGEABLE As String = "ISCHARGEABLE"
+    Public ISINCOMING As String = "ISINCOMING"
+    Public ISINVOICEGROUP As String = "ISINVOICEGROUP"
+    Public ISNONCONFORMING As String = "ISNONCONFORMING"
+    Public ISREPATRIATIONTRANSFER As String = "ISREPATRIATIONTRANSFER"
+    Public LOCATIONID As String = "LOCATIONID"
+    Public NONCONFORMANCENOTES As String = "NONCONFORMANCENOTES"
+    Public ORDERNOTES As String = "ORDERNOTES"
+    Public ORIGINATORCLIENTID As String = "ORIGINATORCLIENTID"
+    Public REPATRIATEDFROMCLIENTID As String = "REPATRIATEDFROMCLIENTID"
+    Public SALESORDERID As String = "SALESORDERID"
+    Public SALESORDERLOADID As String = "SALESORDERLOADID"
+    Public SALESORDERTYPEID As String = "SALESORDERTYPEID"
+    Public SALESORDERTYPENAME As String = "SALESORDERTYPENAME"
+    Public TRANSPORTCOST As String = "TRANSPORTCOST"
+  End Module
+
+End Namespace

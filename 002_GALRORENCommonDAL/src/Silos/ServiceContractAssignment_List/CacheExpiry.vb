@@ -1,0 +1,10 @@
+Namespace Silos.ServiceContractAssignment_List
+
+    ''' <summary>
+    ''' Has no members and holds no state or behaviour.
+    ''' </summary>
+    Public Class CacheExpiry
+
+    End Class
+
+End Namespace

@@ -1,0 +1,10 @@
+Namespace Silos.ServiceContractItem_List
+
+	''' <summary>
+	''' Has no members. Expiry is held on each cache item as ExpiryDateTime.
+	''' </summary>
+	Public Class CacheExpiry
+
+	End Class
+
+End Namespace

@@ -1,0 +1,27 @@
+Namespace Silos.ServiceItemFailureCategory
+''' <summary>
+''' Upper-case column name keys for rows from these procedures. They are public fields, not
+''' constants, so code elsewhere can reassign them at run time.
+''' </summary>
+Public Module Fields
+
+    Public FAILURECATEGORYID As String = "FAILURECATEGORYID"
+    Public FAILURETYPEID As String = "FAILURETYPEID"
+    Public ISREPAIRABLE As String = "ISREPAIRABLE"
+    Public ISWARRANTY As String = "ISWARRANTY"
+    Public SERVICEITEMFAILURECATEGORYID As String = "SERVICEITEMFAILURECATEGORYID"
+    Public SERVICEITEMID As String = "SERVICEITEMID"
+    Public WARRANTYYEAR As String = "WARRANTYYEAR"
+    Public SERVICEITEMTYPEID As String = "SERVICEITEMTYPEID"
+    Public SERVICEITEMFULLNAME As String = "SERVICEITEMFULLNAME"
+    Public HASPROCESSEDASSETSERVICEITEM As String = "HASPROCESSEDASSETSERVICEITEM"
+    Public ISACTIVE As String = "ISACTIVE"
+
+    Public SERVICECONTRACTID As String = "SERVICECONTRACTID"
+    Public ISINVOICEASMAJORREPAIR As String = "ISINVOICEASMAJORREPAIR"
+    Public ISINVOICEASPAINTREPAIRBOSS As String = "ISINVOICEASPAINTREPAIRBOSS"
+    Public ISINVOICEASPAINTREPAIRCANNISTER As String = "ISINVOICEASPAINTREPAIRCANNISTER"
+    Public ISPHOTOREQONNONREPAIRABLEFAILURE As String = "ISPHOTOREQONNONREPAIRABLEFAILURE"
+
+End Module
+End Namespace

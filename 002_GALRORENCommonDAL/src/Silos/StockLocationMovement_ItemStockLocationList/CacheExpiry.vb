@@ -1,0 +1,8 @@
+Namespace Silos.StockLocationMovement_ItemStockLocationList
+''' <summary>
+''' Declares no members and holds no expiry state of its own.
+''' </summary>
+Public Class CacheExpiry
+
+End Class
+End Namespace

@@ -1,0 +1,24 @@
+Namespace Silos.StockLocationMovement_ItemStockLocationList
+''' <summary>
+''' Column name constants for this list. Each value equals its own name, so code can refer to a
+''' column through a member here instead of repeating the string.
+''' </summary>
+Public Module Fields
+	Public ADDEDTEXT As String = "ADDEDTEXT"
+	Public FROMHANDLINGUNITSTOCKLOCATIONNAME As String = "FROMHANDLINGUNITSTOCKLOCATIONNAME"
+	Public FROMLOCATIONNAME As String = "FROMLOCATIONNAME"
+	Public FROMSTOCKLOCATIONSTOCKLOCATIONNAME As String = "FROMSTOCKLOCATIONSTOCKLOCATIONNAME"
+	Public HASPICKLISTID As String = "HASPICKLISTID"
+	Public HASSTOCKTAKEID As String = "HASSTOCKTAKEID"
+	Public ITEMSTOCKLOCATIONID As String = "ITEMSTOCKLOCATIONID"
+	Public MOVEMENTID As String = "MOVEMENTID"
+	Public MOVEMENTTYPENAME As String = "MOVEMENTTYPENAME"
+	Public PICKLISTID As String = "PICKLISTID"
+	Public PICKLISTREF As String = "PICKLISTREF"
+	Public STOCKTAKEID As String = "STOCKTAKEID"
+	Public STOCKTAKEREF As String = "STOCKTAKEREF"
+	Public TOHANDLINGUNITSTOCKLOCATIONNAME As String = "TOHANDLINGUNITSTOCKLOCATIONNAME"
+	Public TOLOCATIONNAME As String = "TOLOCATIONNAME"
+	Public TOSTOCKLOCATIONSTOCKLOCATIONNAME As String = "TOSTOCKLOCATIONSTOCKLOCATIONNAME"
+End Module
+End Namespace

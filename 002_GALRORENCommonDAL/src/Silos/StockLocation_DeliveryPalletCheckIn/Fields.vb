@@ -1,0 +1,24 @@
+Namespace Silos.StockLocation_DeliveryPalletCheckIn
+
+    ''' <summary>
+    ''' Column names of the check-in result set. ApplyLinq reads the ID and name columns by these
+    ''' strings, so they must match the stored procedure's output.
+    ''' </summary>
+    Public Module Fields
+        Public ISACTIVE As String = "ISACTIVE"
+        Public ISDELIVERYPALLETCHECKEDIN As String = "ISDELIVERYPALLETCHECKEDIN"
+        Public ISDISPOSALCHECKINANDDESTROY As String = "ISDISPOSALCHECKINANDDESTROY"
+        Public ISTRIAGECHECKINANDPROCESS As String = "ISTRIAGECHECKINANDPROCESS"
+        Public SALESORDERID As String = "SALESORDERID"
+        Public DELIVERYPALLETSTOCKLOCATIONID As String = "DELIVERYPALLETSTOCKLOCATIONID"
+        Public DELIVERYPALLETSTOCKLOCATIONNAME As String = "DELIVERYPALLETSTOCKLOCATIONNAME"
+        Public ISNOTCHECKINPHOTOREQ As String = "ISNOTCHECKINPHOTOREQ"
+        Public CONSIGNMENTCLIENTNAME As String = "CONSIGNMENTCLIENTNAME"
+        Public ISDIFFERENTDELIVERYPALLETLOCATION As String = "ISDIFFERENTDELIVERYPALLETLOCATION"
+        Public USERDEFAULTLOCATIONNAME As String = "USERDEFAULTLOCATIONNAME"
+        Public ISSALESORDERCHECKEDIN As String = "ISSALESORDERCHECKEDIN"
+        Public HASNOUSERDEFAULTLOCATION As String = "HASNOUSERDEFAULTLOCATION"
+        Public ISGASREGULATORCHECKIN As String = "ISGASREGULATORCHECKIN"
+    End Module
+
+End Namespace

@@ -1,0 +1,23 @@
+Namespace Silos.StockLocation_DeliveryPalletList
+
+''' <summary>
+''' Column names read from cached MasterData rows. ApplyLinq filters on SALESORDERID, LOCATIONID,
+''' PARENTSTOCKLOCATIONID and STOCKLOCATIONSTATUSID, so renaming one breaks that filter.
+''' </summary>
+Public Module Fields
+  Public PARENTSTOCKLOCATIONNAME As String = "PARENTSTOCKLOCATIONNAME"
+  Public SALESORDERID As String = "SALESORDERID"
+  Public SALESORDERLINECOUNT As String = "SALESORDERLINECOUNT"
+  Public STOCKLOCATIONID As String = "STOCKLOCATIONID"
+  Public STOCKLOCATIONNAME As String = "STOCKLOCATIONNAME"
+  Public STOCKLOCATIONSTATUSNAME As String = "STOCKLOCATIONSTATUSNAME"
+  Public TRAFFICLIGHTID As String = "TRAFFICLIGHTID"
+  Public ISACTIVE As String = "ISACTIVE"
+  Public ISNOTACTIVE As String = "ISNOTACTIVE"
+  Public LOCATIONID As String = "LOCATIONID"
+  Public LOCATIONNAME As String = "LOCATIONNAME"
+  Public PARENTSTOCKLOCATIONID As String = "PARENTSTOCKLOCATIONID"
+  Public STOCKLOCATIONSTATUSID As String = "STOCKLOCATIONSTATUSID"
+End Module
+
+End Namespace

@@ -1,0 +1,206 @@
+Imports GALROREN.Common.DAL.Helpers
+Imports GALROREN.Common.Helpers
+
+Namespace Silos.StockLocation_DeliveryPalletParentStockLocationID
+''' <summary>
+''' Holds only the shared sub below and no state of its own. Nothing here needs an instance.
+''' </summary>
+Public Class CacheExpiry
+
+
+    ''' <summary>
+    ''' Empties every cache list named below, in the order written, so that later reads of these
+    ''' queries cannot be served from entries made before this call. Nothing here catches
+    ''' exceptions. If any Clear call throws, the exception passes to the caller and every list
+    ''' after it keeps its old entries, so a caller cannot assume a partial run left nothing stale.
+    ''' No lock is taken here, so a read running on another thread during the call may refill a list
+    ''' that was already cleared.
+    ''' </summary>
+    Public Shared Sub ExpireProcessRelatedCache()
+        ' The entries run by data layer name, grouped by the entity before the underscore. A query
+        ' type whose CacheItemList is not named in this sub is left untouched by this call. A new
+        ' query variant over any of these entities must be added to its group, or its results can
+        ' stay stale after a process step.
+        APSV.DataLayer.Asset.CacheItemList.Clear()
+        APSV.DataLayer.Asset_DispatchOrderProcessing.CacheItemList.Clear()
+        APSV.DataLayer.Asset_DispatchPalletList.CacheItemList.Clear()
+        APSV.DataLayer.Asset_Editor.CacheItemList.Clear()
+        APSV.DataLayer.Asset_Export.CacheItemList.Clear()
+        APSV.DataLayer.Asset_List.CacheItemList.Clear()
+        APSV.DataLayer.Asset_MissingStockLocationID.CacheItemList.Clear()
+        APSV.DataLayer.Asset_OverviewList.CacheItemList.Clear()
+        APSV.DataLayer.Asset_Query.CacheItemList.Clear()
+        APSV.DataLayer.Asset_Search.CacheItemList.Clear()
+        APSV.DataLayer.Asset_StockCageList.CacheItemList.Clear()
+        APSV.DataLayer.Asset_StockTakeSearch.CacheItemList.Clear()
+        APSV.DataLayer.Asset_StocktakeSimpleSearch.CacheItemList.Clear()
+        APSV.DataLayer.AssetCheckIn_ByUniqueIdentifier.CacheItemList.Clear()
+        APSV.DataLayer.AssetCheckIn_List.CacheItemList.Clear()
+        APSV.DataLayer.AssetEvent.CacheItemList.Clear()
+        APSV.DataLayer.AssetStorage_List.CacheItemList.Clear()
+        APSV.DataLayer.AssetStorage_ReportList.CacheItemList.Clear()
+        APSV.DataLayer.AssetStorage_Summary_ReportList.CacheItemList.Clear()
+        APSV.DataLayer.AssetStorage_SummaryList.CacheItemList.Clear()
+        APSV.DataLayer.CalcStockLocation_StockAnalysis.CacheItemList.Clear()
+        APSV.DataLayer.Client_DispatchToClientByDispatchLoadID.CacheItemList.Clear()
+        ' Invoice line lists are cleared with the rest, so a charge list is never served from
+        ' before the movement that this call follows.
+        APSV.DataLayer.ClientInvoiceLine.CacheItemList.Clear()
+        APSV.DataLayer.ClientInvoiceLine_AssetActivity.CacheItemList.Clear()
+        APSV.DataLayer.ClientInvoiceLine_AssetStorage.CacheItemList.Clear()
+        APSV.DataLayer.ClientInvoiceLine_ExportList.CacheItemList.Clear()
+        APSV.DataLayer.ClientInvoiceLine_PalletStorage.CacheItemList.Clear()
+        APSV.DataLayer.ClientInvoiceLine_ReportList.CacheItemList.Clear()
+        ' The conveyor config entries are cleared here as well as the general Config entry at the
+        ' end.
+        APSV.DataLayer.Config_ConveyorMode.CacheItemList.Clear()
+        APSV.DataLayer.Config_ConveyorWebDetails.CacheItemList.Clear()
+        APSV.DataLayer.ConveyorOutput.CacheItemList.Clear()
+        APSV.DataLayer.ConveyorOutput_ByStockCageStockLocationID.CacheItemList.Clear()
+        APSV.DataLayer.ConveyorOutput_StockCageStockLocationName.CacheItemList.Clear()
+        APSV.DataLayer.DispatchLoad.CacheItemList.Clear()
+        APSV.DataLayer.DispatchLoad_List.CacheItemList.Clear()
+        APSV.DataLayer.DispatchLoad_SimpleList.CacheItemList.Clear()
+        APSV.DataLayer.DispatchOrder.CacheItemList.Clear()
+        APSV.DataLayer.DispatchOrder_ByDispatchLoadID.CacheItemList.Clear()
+        APSV.DataLayer.DispatchOrder_DispatchList.CacheItemList.Clear()
+        APSV.DataLayer.DispatchOrder_List.CacheItemList.Clear()
+        APSV.DataLayer.DispatchOrder_SimpleList.CacheItemList.Clear()
+        APSV.DataLayer.DispatchOrder_StockCageValidate.CacheItemList.Clear()
+        APSV.DataLayer.DispatchOrderStockLocation_LayerList.CacheItemList.Clear()
+        APSV.DataLayer.DispatchOrderStockLocation_List.CacheItemList.Clear()
+        APSV.DataLayer.DispatchOrderStockLocation_StockCageFullList.CacheItemList.Clear()
+        APSV.DataLayer.DispatchOrderStockLocation_StockCageList.CacheItemList.Clear()
+        ' Movement lists are query results of their own. Clearing the entity caches above does not
+        ' empty them, so each one has its own line.
+        APSV.DataLayer.Movement_AssetList.CacheItemList.Clear()
+        APSV.DataLayer.Movement_CheckInMovedFromConveyorList.CacheItemList.Clear()
+        APSV.DataLayer.Movement_DispatchOrderProcessedList.CacheItemList.Clear()
+        APSV.DataLayer.Movement_DispatchOrderProcessedWebList.CacheItemList.Clear()
+        APSV.DataLayer.Movement_DispatchPalletList.CacheItemList.Clear()
+        APSV.DataLayer.Movement_List.CacheItemList.Clear()
+        APSV.DataLayer.Movement_ReportList.CacheItemList.Clear()
+        APSV.DataLayer.Movement_StockCageAssetList.CacheItemList.Clear()
+        APSV.DataLayer.Movement_StocktakeList.CacheItemList.Clear()
+        APSV.DataLayer.PickList.CacheItemList.Clear()
+        APSV.DataLayer.PickList_List.CacheItemList.Clear()
+        APSV.DataLayer.PickListItem.CacheItemList.Clear()
+        APSV.DataLayer.PickListItem_DispatchOrderStockLocation.CacheItemList.Clear()
+        APSV.DataLayer.PickListItem_List.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrder.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrder_Add.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrder_List.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrder_Report.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrder_SalesOrderLoadList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrder_Search.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_AssetSerialNoList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_AssetServiceItem.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_AuditTrail.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ByAssetID.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ByDispatchLoadID.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ByDispatchOrderID.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_CheckedInList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_CheckedInWebList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_CheckInEditor.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ConveyorList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_DestructionApprovalList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_DestructionList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_DispatchApprovalList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedSummaryList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionInProgressList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionReviewList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ForeignAssetDispatchDestructionList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ForeignAssetPendingList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ForeignAssetPendingSummaryList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_IsCheckedInServiceContractReq.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_List.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_MissingFileRefID.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_MoreWorkReq.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_OperativeDestructionList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_OriginalServiceContractList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ProcessingForeignAssetDecisionList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ProcessingSummaryList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_RepatAllOwnerEmailList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_RepatAssetDecisionInProgressList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_RepatAssetDispatchDestructionList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_RepatList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_RepatriationTransferList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_ServiceContractTransferList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_SimpleList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_StockLayerStockLocationEditor.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_Summary_ReportList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_UndoDispatchApprovalList.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_Validate.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderLine_WebAuditTrail.CacheItemList.Clear()
+        APSV.DataLayer.SalesOrderTransferLine_List.CacheItemList.Clear()
+        ' Stock location lists come in several forms: list, simple list, label, search and count.
+        ' Each form keeps its own CacheItemList, so every form needs its own Clear call.
+        APSV.DataLayer.StockLocation_CheckInArea.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_DeliveryPalletCheckIn.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_DeliveryPalletLabel.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_DeliveryPalletList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_DispatchLayerList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_DispatchLayerSimpleList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_DispatchPallet.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_DispatchPalletIsCompleteOrClosedList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_DispatchPalletLabel.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_DispatchPalletList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_HandlingUnit.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_HandlingUnitLabel.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_HandlingUnitList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_ItemList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_ItemReportList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_SimpleList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockCage.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockCageByHandlingUnitList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockCageCount.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockCageLabel.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockCageList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockCageSearch.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockCageSimpleList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockLayerList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockLayerSimpleList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockLocationList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_StockTakeSearch.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_SuggestedDispatchPallet.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_SuggestedStockCageByAssetID.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_SuggestedStockCageCheckIn.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_Summary.CacheItemList.Clear()
+        APSV.DataLayer.StockLocation_Validate.CacheItemList.Clear()
+        APSV.DataLayer.StockLocationMovement_HandlingUnitStockCageList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocationMovement_ItemStockLocationList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocationMovement_List.CacheItemList.Clear()
+        APSV.DataLayer.StockLocationMovement_PickListList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocationMovement_ReportList.CacheItemList.Clear()
+        APSV.DataLayer.StockLocationMovement_StocktakeList.CacheItemList.Clear()
+        ' The names in this group differ only in the case of "StockTake" and "Stocktake". Both
+        ' spellings appear as separate types and both are cleared.
+        APSV.DataLayer.StockTake.CacheItemList.Clear()
+        APSV.DataLayer.Stocktake_List.CacheItemList.Clear()
+        APSV.DataLayer.StockTake_Simple.CacheItemList.Clear()
+        APSV.DataLayer.Stocktake_SimpleList.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeAsset.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeAsset_FullList.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeAssetAudit.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeItem.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeItem_FullList.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeStockLocation.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeStockLocation_DispatchPalletList.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeStockLocation_SimpleList.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeStockLocation_StockCageList.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeStockLocation_StockLocationList.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeStockLocation_StocktakeItemCount.CacheItemList.Clear()
+        APSV.DataLayer.StocktakeStockLocation_TempStockCageStockLocationID.CacheItemList.Clear()
+        ' Config stands outside the name-ordered run above and is cleared last. A change to the
+        ' ordering of the other entries should still keep this line in the sub.
+        APSV.DataLayer.Config.CacheItemList.Clear()
+
+    End Sub
+
+
+End Class
+
+End Namespace

@@ -1,0 +1,9 @@
+Imports GALROREN.Common.DAL.Framework
+
+Namespace Silos.StockLocation_DispatchLayerList
+  ''' <summary>
+  ''' Declares no members; each entry's ExpiryDateTime is checked in API.Get.
+  ''' </summary>
+  Public Class CacheExpiry
+  End Class
+End Namespace

@@ -1,0 +1,20 @@
+Namespace Silos.StockLocation_DispatchLayerList
+	''' <summary>
+	''' Column names in the result of usp_GetStockLocation_DispatchLayerList. Change them only
+	''' together with the procedure.
+	''' </summary>
+	Public Module Fields
+		Public ASSETCOUNT As String = "ASSETCOUNT"
+		Public DISPATCHLAYERCOMPLETEDTEXT As String = "DISPATCHLAYERCOMPLETEDTEXT"
+		Public DISPATCHPALLETSTOCKLOCATIONID As String = "DISPATCHPALLETSTOCKLOCATIONID"
+		Public ISACTIVE As String = "ISACTIVE"
+		Public ISDISPATCHLAYERCOMPLETE As String = "ISDISPATCHLAYERCOMPLETE"
+		Public ISNOTDISPATCHLAYERCOMPLETE As String = "ISNOTDISPATCHLAYERCOMPLETE"
+		Public STOCKLOCATIONID As String = "STOCKLOCATIONID"
+		Public STOCKLOCATIONNAME As String = "STOCKLOCATIONNAME"
+		Public STOCKLOCATIONSTATUSNAME As String = "STOCKLOCATIONSTATUSNAME"
+		Public TRAFFICLIGHTID As String = "TRAFFICLIGHTID"
+		Public STOCKLOCATIONNO As String = "STOCKLOCATIONNO"
+		Public ASSETTYPENAME As String = "ASSETTYPENAME"
+	End Module
+End Namespace

@@ -1,0 +1,10 @@
+Namespace Silos.StockLocation_DispatchPalletIsCompleteOrClosedList
+
+  ''' <summary>
+  ''' Declares no members, so it holds no state or behaviour.
+  ''' </summary>
+  Public Class CacheExpiry
+
+  End Class
+
+End Namespace

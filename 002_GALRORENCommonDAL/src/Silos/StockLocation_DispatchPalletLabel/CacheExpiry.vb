@@ -1,0 +1,10 @@
+Namespace Silos.StockLocation_DispatchPalletLabel
+
+''' <summary>
+''' Has no members. Expiry uses each cache item's ExpiryDateTime.
+''' </summary>
+Public Class CacheExpiry
+	
+End Class
+
+End Namespace

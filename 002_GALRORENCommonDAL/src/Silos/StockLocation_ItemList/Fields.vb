@@ -1,0 +1,23 @@
+Namespace Silos.StockLocation_ItemList
+''' <summary>
+''' Column names ApplyLinq reads from MasterData. HASASSET, HASNOASSET, STOCKLOCATIONSTOCKLOCATIONID
+''' and STOCKLOCATIONTYPEID must be in the procedure's result or filtering fails. These are Public
+''' fields, not constants.
+''' </summary>
+Public Module Fields
+    Public ASSETCOUNT As String = "ASSETCOUNT"
+    Public HASASSET As String = "HASASSET"
+    Public ISDISPATCHPALLET As String = "ISDISPATCHPALLET"
+    Public ISHANDLINGUNIT As String = "ISHANDLINGUNIT"
+    Public ISNOTDELIVERYPALLET As String = "ISNOTDELIVERYPALLET"
+    Public ISSTOCKCAGE As String = "ISSTOCKCAGE"
+    Public ITEMSTOCKLOCATIONID As String = "ITEMSTOCKLOCATIONID"
+    Public ITEMSTOCKLOCATIONNAME As String = "ITEMSTOCKLOCATIONNAME"
+    Public STOCKLOCATIONSTOCKLOCATIONID As String = "STOCKLOCATIONSTOCKLOCATIONID"
+    Public STOCKLOCATIONSTOCKLOCATIONNAME As String = "STOCKLOCATIONSTOCKLOCATIONNAME"
+    Public STOCKLOCATIONTYPEID As String = "STOCKLOCATIONTYPEID"
+    Public STOCKLOCATIONTYPENAME As String = "STOCKLOCATIONTYPENAME"
+    Public HASNOASSET As String = "HASNOASSET"
+    Public LOCATIONID As String = "LOCATIONID"
+End Module
+End Namespace

@@ -1,0 +1,9 @@
+Namespace Silos.StockLocation_SimpleList
+''' <summary>
+''' Declares no members. API.Get checks expiry against each item's ExpiryDateTime.
+''' </summary>
+Public Class CacheExpiry
+
+
+End Class
+End Namespace

@@ -1,0 +1,27 @@
+Namespace Silos.StockLocation_StockCageByHandlingUnitList
+''' <summary>
+''' Each value equals its member name. These are Public fields rather than Const, so any caller can
+''' reassign them at run time. Keep them in step with the columns of the handling-unit list result.
+''' </summary>
+Public Module Fields
+    Public ADDEDTEXT As String = "ADDEDTEXT"
+    Public ASSETCOUNT As String = "ASSETCOUNT"
+    Public CONSIGNMENTCLIENTNAME As String = "CONSIGNMENTCLIENTNAME"
+    Public ISACTIVE As String = "ISACTIVE"
+    Public ISINTERNAL As String = "ISINTERNAL"
+    Public ISSTOCKCAGEFOREIGNASSET As String = "ISSTOCKCAGEFOREIGNASSET"
+    Public LAYERCOUNT As String = "LAYERCOUNT"
+    Public STOCKCAGEASSETMODELNAME As String = "STOCKCAGEASSETMODELNAME"
+    Public STOCKCAGEASSETSTATUSNAME As String = "STOCKCAGEASSETSTATUSNAME"
+    Public STOCKCAGEASSETTYPENAME As String = "STOCKCAGEASSETTYPENAME"
+    Public STOCKCAGEFAILURECATEGORYNAME As String = "STOCKCAGEFAILURECATEGORYNAME"
+    Public STOCKCAGEMODELGROUPNAME As String = "STOCKCAGEMODELGROUPNAME"
+    Public STOCKCAGESERVICECONTRACTNAME As String = "STOCKCAGESERVICECONTRACTNAME"
+    Public STOCKLOCATIONID As String = "STOCKLOCATIONID"
+    Public STOCKLOCATIONNAME As String = "STOCKLOCATIONNAME"
+    Public HANDLINGUNITSTOCKLOCATIONID As String = "HANDLINGUNITSTOCKLOCATIONID"
+    Public TRAFFICLIGHTID As String = "TRAFFICLIGHTID"
+    Public STOCKLOCATIONSTATUSNAME As String = "STOCKLOCATIONSTATUSNAME"
+End Module
+
+End Namespace

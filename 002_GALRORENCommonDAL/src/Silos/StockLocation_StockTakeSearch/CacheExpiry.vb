@@ -1,0 +1,10 @@
+Namespace Silos.StockLocation_StockTakeSearch
+
+''' <summary>
+''' Declares no members; the API checks expiry through each item's ExpiryDateTime.
+''' </summary>
+Public Class CacheExpiry
+
+End Class
+
+End Namespace

@@ -1,0 +1,214 @@
+Imports GALROREN.Common.DAL.Helpers.Extensions
+Imports GALROREN.Common.Helpers
+
+Namespace Silos.StocktakeStockLocation
+''' <summary>
+''' Shared-only helper that empties cached lists after a stocktake stock location is deleted. No
+''' instance is needed.
+''' </summary>
+Public Class CacheExpiry
+
+  ''' <summary>
+  ''' Call this after a stocktake stock location is deleted, so later reads fetch fresh data instead
+  ''' of cached lists that may still refer to it. It takes no key, so each list is emptied whole,
+  ''' not only entries tied to the deleted location. Every entry of these types is refetched on its
+  ''' next read. A new cached list that can hold related data must be added here, or it keeps
+  ''' serving what it held before the delete. There is no exception handling, so if one Clear
+  ''' throws, every list after it keeps its entries.
+  ''' </summary>
+  Public Shared Sub ExpireDeleteRelatedCache()
+    ' Asset lists, including stocktake searches and stock cage lists, may show assets against the
+    ' deleted location.
+    APSV.DataLayer.Asset.CacheItemList.Clear
+    APSV.DataLayer.Asset_DispatchOrderProcessing.CacheItemList.Clear
+    APSV.DataLayer.Asset_DispatchPalletList.CacheItemList.Clear
+    APSV.DataLayer.Asset_Editor.CacheItemList.Clear
+    APSV.DataLayer.Asset_Export.CacheItemList.Clear
+    APSV.DataLayer.Asset_List.CacheItemList.Clear
+    APSV.DataLayer.Asset_MissingStockLocationID.CacheItemList.Clear
+    APSV.DataLayer.Asset_OverviewList.CacheItemList.Clear
+    APSV.DataLayer.Asset_Query.CacheItemList.Clear
+    APSV.DataLayer.Asset_Search.CacheItemList.Clear
+    APSV.DataLayer.Asset_StockCageList.CacheItemList.Clear
+    APSV.DataLayer.Asset_StockTakeSearch.CacheItemList.Clear
+    APSV.DataLayer.Asset_StocktakeSimpleSearch.CacheItemList.Clear
+    APSV.DataLayer.AssetCheckIn_ByUniqueIdentifier.CacheItemList.Clear
+    APSV.DataLayer.AssetCheckIn_List.CacheItemList.Clear
+    APSV.DataLayer.AssetEvent.CacheItemList.Clear
+    APSV.DataLayer.AssetStorage_List.CacheItemList.Clear
+    APSV.DataLayer.AssetStorage_ReportList.CacheItemList.Clear
+    APSV.DataLayer.AssetStorage_Summary_ReportList.CacheItemList.Clear
+    APSV.DataLayer.AssetStorage_SummaryList.CacheItemList.Clear
+    ' Stock analysis is calculated from stock locations, so a cached result may include the
+    ' deleted one.
+    APSV.DataLayer.CalcStockLocation_StockAnalysis.CacheItemList.Clear
+    APSV.DataLayer.Client_DispatchToClientByDispatchLoadID.CacheItemList.Clear
+    ' Invoice lines for asset and pallet storage may carry data tied to stock locations.
+    APSV.DataLayer.ClientInvoiceLine.CacheItemList.Clear
+    APSV.DataLayer.ClientInvoiceLine_AssetActivity.CacheItemList.Clear
+    APSV.DataLayer.ClientInvoiceLine_AssetStorage.CacheItemList.Clear
+    APSV.DataLayer.ClientInvoiceLine_ExportList.CacheItemList.Clear
+    APSV.DataLayer.ClientInvoiceLine_PalletStorage.CacheItemList.Clear
+    APSV.DataLayer.ClientInvoiceLine_ReportList.CacheItemList.Clear
+    ' Conveyor configuration and output lists are keyed in part by stock cage stock location, as
+    ' the names of the lists below show.
+    APSV.DataLayer.Config_ConveyorMode.CacheItemList.Clear
+    APSV.DataLayer.Config_ConveyorWebDetails.CacheItemList.Clear
+    APSV.DataLayer.ConveyorOutput.CacheItemList.Clear
+    APSV.DataLayer.ConveyorOutput_ByStockCageStockLocationID.CacheItemList.Clear
+    APSV.DataLayer.ConveyorOutput_StockCageStockLocationName.CacheItemList.Clear
+    ' Dispatch loads, orders and their stock location lists may point at pallets or cages linked
+    ' to the deleted location.
+    APSV.DataLayer.DispatchLoad.CacheItemList.Clear
+    APSV.DataLayer.DispatchLoad_List.CacheItemList.Clear
+    APSV.DataLayer.DispatchLoad_SimpleList.CacheItemList.Clear
+    APSV.DataLayer.DispatchOrder.CacheItemList.Clear
+    APSV.DataLayer.DispatchOrder_ByDispatchLoadID.CacheItemList.Clear
+    APSV.DataLayer.DispatchOrder_DispatchList.CacheItemList.Clear
+    APSV.DataLayer.DispatchOrder_List.CacheItemList.Clear
+    APSV.DataLayer.DispatchOrder_SimpleList.CacheItemList.Clear
+    APSV.DataLayer.DispatchOrder_StockCageValidate.CacheItemList.Clear
+    APSV.DataLayer.DispatchOrderStockLocation_LayerList.CacheItemList.Clear
+    APSV.DataLayer.DispatchOrderStockLocation_List.CacheItemList.Clear
+    APSV.DataLayer.DispatchOrderStockLocation_StockCageFullList.CacheItemList.Clear
+    APSV.DataLayer.DispatchOrderStockLocation_StockCageList.CacheItemList.Clear
+    ' Movement lists include a stocktake list, so movements recorded during the stocktake may
+    ' still be cached.
+    APSV.DataLayer.Movement_AssetList.CacheItemList.Clear
+    APSV.DataLayer.Movement_CheckInMovedFromConveyorList.CacheItemList.Clear
+    APSV.DataLayer.Movement_DispatchOrderProcessedList.CacheItemList.Clear
+    APSV.DataLayer.Movement_DispatchOrderProcessedWebList.CacheItemList.Clear
+    APSV.DataLayer.Movement_DispatchPalletList.CacheItemList.Clear
+    APSV.DataLayer.Movement_List.CacheItemList.Clear
+    APSV.DataLayer.Movement_ReportList.CacheItemList.Clear
+    APSV.DataLayer.Movement_StockCageAssetList.CacheItemList.Clear
+    APSV.DataLayer.Movement_StocktakeList.CacheItemList.Clear
+    ' Pick list items carry a dispatch order stock location, so cached picks may reference the
+    ' deleted one.
+    APSV.DataLayer.PickList.CacheItemList.Clear
+    APSV.DataLayer.PickList_List.CacheItemList.Clear
+    APSV.DataLayer.PickListItem.CacheItemList.Clear
+    APSV.DataLayer.PickListItem_DispatchOrderStockLocation.CacheItemList.Clear
+    APSV.DataLayer.PickListItem_List.CacheItemList.Clear
+    ' Sales order and sales order line lists are cleared in full, including the stock layer and
+    ' stock location editor list.
+    APSV.DataLayer.SalesOrder.CacheItemList.Clear
+    APSV.DataLayer.SalesOrder_Add.CacheItemList.Clear
+    APSV.DataLayer.SalesOrder_List.CacheItemList.Clear
+    APSV.DataLayer.SalesOrder_Report.CacheItemList.Clear
+    APSV.DataLayer.SalesOrder_SalesOrderLoadList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrder_Search.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_AssetSerialNoList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_AssetServiceItem.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_AuditTrail.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ByAssetID.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ByDispatchLoadID.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ByDispatchOrderID.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_CheckedInList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_CheckedInWebList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_CheckInEditor.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ConveyorList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_DestructionApprovalList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_DestructionList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_DispatchApprovalList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedSummaryList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionInProgressList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionReviewList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ForeignAssetDispatchDestructionList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ForeignAssetPendingList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ForeignAssetPendingSummaryList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_IsCheckedInServiceContractReq.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_List.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_MissingFileRefID.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_MoreWorkReq.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_OperativeDestructionList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_OriginalServiceContractList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ProcessingForeignAssetDecisionList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ProcessingSummaryList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_RepatAllOwnerEmailList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_RepatAssetDecisionInProgressList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_RepatAssetDispatchDestructionList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_RepatList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_RepatriationTransferList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_ServiceContractTransferList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_SimpleList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_StockLayerStockLocationEditor.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_Summary_ReportList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_UndoDispatchApprovalList.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_Validate.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderLine_WebAuditTrail.CacheItemList.Clear
+    APSV.DataLayer.SalesOrderTransferLine_List.CacheItemList.Clear
+    ' Every stock location list is emptied: cages, layers, pallets, handling units, labels, counts
+    ' and suggestions.
+    APSV.DataLayer.StockLocation_CheckInArea.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_DeliveryPalletCheckIn.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_DeliveryPalletLabel.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_DeliveryPalletList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_DispatchLayerList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_DispatchLayerSimpleList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_DispatchPallet.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_DispatchPalletIsCompleteOrClosedList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_DispatchPalletLabel.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_DispatchPalletList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_HandlingUnit.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_HandlingUnitLabel.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_HandlingUnitList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_ItemList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_ItemReportList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_SimpleList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_StockCage.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_StockCageByHandlingUnitList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_StockCageCount.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_StockCageLabel.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_StockCageList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_StockCageSearch.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_StockCageSimpleList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_StockLayerList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_StockLayerSimpleList.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_StockLocationList.CacheItemList.Clear
+    ' The stocktake search over stock locations may still list the deleted location as part of a
+    ' stocktake.
+    APSV.DataLayer.StockLocation_StockTakeSearch.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_SuggestedDispatchPallet.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_SuggestedStockCageByAssetID.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_SuggestedStockCageCheckIn.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_Summary.CacheItemList.Clear
+    APSV.DataLayer.StockLocation_Validate.CacheItemList.Clear
+    ' Stock location movement lists include a stocktake list and may still show moves in or out of
+    ' the deleted location.
+    APSV.DataLayer.StockLocationMovement_HandlingUnitStockCageList.CacheItemList.Clear
+    APSV.DataLayer.StockLocationMovement_ItemStockLocationList.CacheItemList.Clear
+    APSV.DataLayer.StockLocationMovement_List.CacheItemList.Clear
+    APSV.DataLayer.StockLocationMovement_PickListList.CacheItemList.Clear
+    APSV.DataLayer.StockLocationMovement_ReportList.CacheItemList.Clear
+    APSV.DataLayer.StockLocationMovement_StocktakeList.CacheItemList.Clear
+    ' Stocktake lists and their asset and item lists may hold totals or rows counted against the
+    ' deleted location.
+    APSV.DataLayer.StockTake.CacheItemList.Clear
+    APSV.DataLayer.Stocktake_List.CacheItemList.Clear
+    APSV.DataLayer.StockTake_Simple.CacheItemList.Clear
+    APSV.DataLayer.Stocktake_SimpleList.CacheItemList.Clear
+    APSV.DataLayer.StocktakeAsset.CacheItemList.Clear
+    APSV.DataLayer.StocktakeAsset_FullList.CacheItemList.Clear
+    APSV.DataLayer.StocktakeAsset_WebList.CacheItemList.Clear
+    APSV.DataLayer.StocktakeAssetAudit.CacheItemList.Clear
+    APSV.DataLayer.StocktakeItem.CacheItemList.Clear
+    APSV.DataLayer.StocktakeItem_FullList.CacheItemList.Clear
+    ' These lists cache the deleted type itself and its counts. Left in place, they may still
+    ' return the removed row or a stale asset or item count.
+    APSV.DataLayer.StocktakeStockLocation.CacheItemList.Clear
+    APSV.DataLayer.StocktakeStockLocation_DispatchPalletList.CacheItemList.Clear
+    APSV.DataLayer.StocktakeStockLocation_SimpleList.CacheItemList.Clear
+    APSV.DataLayer.StocktakeStockLocation_StockCageList.CacheItemList.Clear
+    APSV.DataLayer.StocktakeStockLocation_StockLocationList.CacheItemList.Clear
+    APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.CacheItemList.Clear
+    APSV.DataLayer.StocktakeStockLocation_StocktakeItemCount.CacheItemList.Clear
+    APSV.DataLayer.StocktakeStockLocation_TempStockCageStockLocationID.CacheItemList.Clear
+    ' The general configuration cache is emptied as well, separately from the conveyor
+    ' configuration lists cleared above.
+    APSV.DataLayer.Config.CacheItemList.Clear
+  End Sub
+End Class
+End Namespace

@@ -1,0 +1,12 @@
+Namespace Silos.StocktakeStockLocation_TempStockCageStockLocationID
+''' <summary>
+''' Has no members.
+''' </summary>
+Public Class CacheExpiry
+
+  Public Sub New()
+
+  End Sub
+
+End Class
+End Namespace

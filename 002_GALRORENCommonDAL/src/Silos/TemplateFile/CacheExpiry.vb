@@ -1,0 +1,18 @@
+Imports GALROREN.Common.DAL.Helpers
+
+Namespace Silos.TemplateFile
+''' <summary>
+''' Both subs empty both caches entirely, not just entries for one TemplateFileID.
+''' </summary>
+Public Class CacheExpiry
+    Public Shared Sub ExpireSaveRelatedCache()
+        Helpers.APSV.DataLayer.FileRef_OrphanList.CacheItemList.Clear()
+        Helpers.APSV.DataLayer.TemplateFile.CacheItemList.Clear()
+    End Sub
+
+    Public Shared Sub ExpireDeleteRelatedCache()
+        Helpers.APSV.DataLayer.FileRef_OrphanList.CacheItemList.Clear()
+        Helpers.APSV.DataLayer.TemplateFile.CacheItemList.Clear()
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,8 @@
+Namespace Silos.UndoDispatchApproval_InvalidImport
+	''' <summary>
+	''' Empty: loading this silo clears no other caches.
+	''' </summary>
+	Public Class CacheExpiry
+
+	End Class
+End Namespace

@@ -1,0 +1,193 @@
+Imports RalnoRo.WinForms.Interfaces
+Imports RalnoRo.WinForms.Security
+Imports RalnoRo.WinForms.Settings
+
+Namespace Helpers
+''' <summary>
+''' This holds nine separate permission layers for one control. The effective permission is the
+''' highest enum value among them.
+''' </summary>
+Public Class ControlPermissionHelper
+
+#Region " Declarations "
+  Private _modalPermissionType As PermissionType = PermissionType.FullAccess
+  Private _runtimePermissionType As PermissionType = PermissionType.FullAccess
+  Private _designPermissionType As PermissionType = PermissionType.FullAccess
+  Private _securityPermissionType As PermissionType = PermissionType.FullAccess
+  Private _appInstancePermissionType As PermissionType = PermissionType.FullAccess
+  Private _statePermissionType As PermissionType = PermissionType.FullAccess
+  Private _dependencyPermissionType As PermissionType = PermissionType.FullAccess
+  Private _cascadePermissionType As PermissionType = PermissionType.FullAccess
+  Private _superFilterPermissionType As PermissionType = PermissionType.FullAccess
+  Private _securityGroup As String = Nothing
+
+  Friend control As IPermissionable
+  Friend Property LastPermissionType As PermissionType
+
+  Public ReadOnly Property CurrentPermissionType As PermissionType
+    Get
+
+      Dim permissionTypes As New List(Of Integer)
+      permissionTypes.Add(Me.ModalPermissionType)
+      permissionTypes.Add(Me.RuntimePermissionType)
+      permissionTypes.Add(Me.DesignPermissionType)
+      permissionTypes.Add(Me.SecurityPermissionType)
+      permissionTypes.Add(Me.AppInstancePermissionType)
+      permissionTypes.Add(Me.StatePermissionType)
+      permissionTypes.Add(Me.DependencyPermissionType)
+      permissionTypes.Add(Me.CascadePermissionType)
+      permissionTypes.Add(Me.SuperFilterLockPermissionType)
+
+      ' Lowering one layer changes nothing while another layer stays higher.
+      CurrentPermissionType = permissionTypes.Max
+    End Get
+  End Property
+
+  Public ReadOnly Property IsModal As Boolean
+    Get
+      ' True only when the modal layer is ReadOnly or AccessDenied.
+      Return Me.ModalPermissionType = PermissionType.ReadOnly Or Me.ModalPermissionType = PermissionType.AccessDenied
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' Modal, Dependency, Runtime, SuperFilterLock, Cascade and AppInstance reapply at once. After
+  ''' setting Design, Security or State, call ApplyPermissionType yourself.
+  ''' </summary>
+  Public Property ModalPermissionType As PermissionType
+    Get
+      Return _modalPermissionType
+    End Get
+    Set(value As PermissionType)
+      _modalPermissionType = value
+      control.ApplyPermissionType()
+    End Set
+  End Property
+
+  Public Property DesignPermissionType As PermissionType
+    Get
+      Return _designPermissionType
+    End Get
+    Set(value As PermissionType)
+      _designPermissionType = value
+    End Set
+  End Property
+
+  Public Property StatePermissionType As PermissionType
+    Get
+      Return _statePermissionType
+    End Get
+    Set(value As PermissionType)
+      ' The state layer only ever rises. ResetState is the only way to lower it, and it does not
+      ' reapply.
+      If value > _statePermissionType Then
+        _statePermissionType = value
+      End If
+    End Set
+  End Property
+
+  Public Property DependencyPermissionType As PermissionType
+    Get
+      Return _dependencyPermissionType
+    End Get
+    Set(value As PermissionType)
+      _dependencyPermissionType = value
+      control.ApplyPermissionType()
+    End Set
+  End Property
+
+  Public Property RuntimePermissionType As PermissionType
+    Get
+      Return _runtimePermissionType
+    End Get
+    Set(value As PermissionType)
+      _runtimePermissionType = value
+      control.ApplyPermissionType()
+    End Set
+  End Property
+
+  Friend Property SecurityPermissionType As PermissionType
+    Get
+      Return _securityPermissionType
+    End Get
+    Set(value As PermissionType)
+      _securityPermissionType = value
+    End Set
+  End Property
+
+  Public Property SuperFilterLockPermissionType As PermissionType
+    Get
+      Return _superFilterPermissionType
+    End Get
+    Set(value As PermissionType)
+      _superFilterPermissionType = value
+      control.ApplyPermissionType()
+    End Set
+  End Property
+
+  Public Property CascadePermissionType As PermissionType
+    Get
+      Return _cascadePermissionType
+    End Get
+    Set(value As PermissionType)
+      _cascadePermissionType = value
+      control.ApplyPermissionType()
+    End Set
+  End Property
+
+  Public Property AppInstancePermissionType As PermissionType
+    Get
+      Return _appInstancePermissionType
+    End Get
+    Set(value As PermissionType)
+      _appInstancePermissionType = value
+      control.ApplyPermissionType()
+    End Set
+  End Property
+
+  Public Property SecurityGroup As String
+    Get
+      Return _securityGroup
+    End Get
+    Set(value As String)
+      _securityGroup = value
+
+      ' The lookup is skipped for an empty group or when no user is logged in. Clearing the group
+      ' leaves the security layer at its previous value.
+      If SecurityGroup IsNot Nothing AndAlso SecurityGroup <> "" AndAlso WFSV.IsUserLoggedIn = True Then
+
+        Dim securityGroupPermissionType = WFSV.CurrentUser.SecurityContext.GetPermissionType(SecurityGroup, False)
+        ' This writes through the helper the control exposes, not necessarily Me.
+        control.ControlPermissionHelper.SecurityPermissionType = securityGroupPermissionType
+
+      End If
+    End Set
+  End Property
+
+#End Region 'Declarations
+
+#Region " Constructor "
+
+  ''' <summary>
+  ''' control must not be Nothing, because most setters call into it.
+  ''' </summary>
+  Sub New(control as IPermissionable)
+    Me.control = control
+  End Sub
+
+#End Region 'Constructor
+
+#Region " Methods "
+
+  Public Sub ResetState()
+    _statePermissionType = PermissionType.FullAccess
+  End Sub
+
+  Public Sub ApplyPermissionType()
+    control.ApplyPermissionType()
+  End Sub
+
+#End Region 'Methods
+
+End Class
+End Namespace

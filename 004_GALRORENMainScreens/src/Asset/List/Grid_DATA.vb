@@ -1,0 +1,32 @@
+Imports GALROREN.Common.DAL.Framework
+Imports GALROREN.Common.Helpers
+
+Namespace Asset.List
+    ''' <summary>
+    ''' Shares one cache item for the asset list across the whole process; Nothing means no usable
+    ''' cached list.
+    ''' </summary>
+    Friend Module Grid_DATA
+
+        Public Property CacheItem As CacheItem
+
+        Public Function IsValid() As Boolean
+
+            If (CacheItem Is Nothing) Then Return False
+
+            ' An expiry equal to Date.Now counts as expired; Or evaluates both sides, so
+            ' CacheExists always runs.
+            If Not APSV.DataLayer.Asset_List.CacheExists(CacheItem.CacheItemID) Or
+                    Date.Compare(CacheItem.ExpiryDateTime, Date.Now) <= 0 Then
+
+                CacheItem = Nothing
+
+                Return False
+            Else
+
+                Return True
+            End If
+        End Function
+
+    End Module
+End Namespace

@@ -1,0 +1,13 @@
+Namespace AssetModel.List
+
+    ''' <summary>
+    ''' Immutable value: HasNoGridData is set only by the constructor.
+    ''' </summary>
+    Public Structure State
+        Public ReadOnly Property HasNoGridData As Boolean
+        Public Sub New(ByVal HasNoGridData As Boolean)
+            _HasNoGridData = HasNoGridData
+        End Sub
+    End Structure
+
+End Namespace

@@ -1,0 +1,14 @@
+Namespace Asset_MissingStockLocationID.List
+
+    ''' <summary>
+    ''' Both flags default to False until the caller sets them.
+    ''' </summary>
+    Public Class SpawnParameters
+        Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
+
+        Property [HasSpawnCallValue] As Boolean = False
+        Property [HasVisibleFilterSpawnCallValue] As Boolean = False
+
+    End Class
+
+End Namespace

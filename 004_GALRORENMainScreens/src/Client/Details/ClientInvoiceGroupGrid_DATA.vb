@@ -1,0 +1,23 @@
+Imports GALROREN.Common.DAL.Framework
+Imports GALROREN.Common.Helpers
+
+Namespace Client.Details
+Module ClientInvoiceGroupGrid_DATA
+
+    Public Property CacheItem As CacheItem
+
+    ''' <summary>
+    ''' True only while the grid cache is set, still held by ClientInvoiceGroup, and not yet
+    ''' expired.
+    ''' </summary>
+    Public Function IsValid() As Boolean
+        If CacheItem Is Nothing Then Return False
+        If Not APSV.DataLayer.ClientInvoiceGroup.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= Date.Now Then
+            CacheItem = Nothing
+            Return False
+        End If
+        Return True
+    End Function
+
+End Module
+End Namespace

@@ -1,0 +1,19 @@
+Imports GALROREN.Common
+
+Namespace ClientPriceReview.Editor
+
+	''' <summary>
+	''' Add and Edit are fixed at construction.
+	''' </summary>
+	Public Structure State
+		Public ReadOnly Property Add As Boolean
+		Public ReadOnly Property Edit As Boolean
+
+		Public Sub New(ByVal Add As Boolean, ByVal Edit As Boolean)
+			_Add = Add
+			_Edit = Edit
+		End Sub
+
+	End Structure
+
+End Namespace

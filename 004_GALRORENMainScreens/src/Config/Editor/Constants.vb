@@ -1,0 +1,8 @@
+Namespace Config.Editor
+    Module Constants
+        ''' <summary>
+        ''' Only a main tab is keyed; no buttons are declared for this editor.
+        ''' </summary>
+        Public Const TAB_MAIN As String = "Main"
+    End Module
+End Namespace

@@ -1,0 +1,8 @@
+Namespace CriticalError.Editor
+    Module Constants
+        ''' <summary>
+        ''' Only a main tab; no buttons are declared here.
+        ''' </summary>
+        Public Const TAB_MAIN As String = "Main"
+    End Module
+End Namespace

@@ -1,0 +1,15 @@
+Namespace ExcelImport_DispatchOrder.Editor
+Module Constants
+
+#Region "Tabs"
+
+    ''' <summary>
+    ''' There are no grids here; DispatchOrderImport.Details defines the valid and invalid row
+    ''' grids.
+    ''' </summary>
+    Public Const TAB_MAIN As String = "Main"
+
+#End Region
+
+End Module
+End Namespace

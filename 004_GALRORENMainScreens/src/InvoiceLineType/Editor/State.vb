@@ -1,0 +1,15 @@
+Namespace InvoiceLineType.Editor
+
+    ''' <summary>
+    ''' A default State leaves both Add and Edit False.
+    ''' </summary>
+    Public Structure State
+        Public ReadOnly Property Add As Boolean
+        Public ReadOnly Property Edit As Boolean
+
+        Public Sub New(ByVal Add As Boolean, ByVal Edit As Boolean)
+            _Add = Add
+            _Edit = Edit
+        End Sub
+    End Structure
+End Namespace

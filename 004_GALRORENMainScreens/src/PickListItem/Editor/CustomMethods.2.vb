@@ -1,0 +1,7 @@
+Namespace PickListItem.Editor
+
+    Partial Public Class CustomMethods
+
+    End Class
+
+End Namespace

@@ -1,0 +1,16 @@
+Namespace PickListItem.Editor
+  ''' <summary>
+  ''' GetState always sets exactly one of Add and Edit, from whether PickListItemID has a value.
+  ''' </summary>
+  Public Structure State
+
+    Public ReadOnly Property Add As Boolean
+    Public ReadOnly Property Edit As Boolean
+
+    Public Sub New(Add As Boolean, Edit As Boolean)
+      _Add = Add
+      _Edit = Edit
+    End Sub
+
+  End Structure
+End Namespace

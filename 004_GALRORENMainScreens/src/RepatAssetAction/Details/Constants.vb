@@ -1,0 +1,35 @@
+Namespace RepatAssetAction.Details
+Module Constants
+
+    Public Const TAB_MAIN As String = "Main"
+    Public Const TAB_SALESORDERLINE As String = "SalesOrderLine"
+    Public Const TAB_REPATASSETACTION_VALIDIMPORT As String = "RepatAssetAction_ValidImport"
+    Public Const TAB_REPATASSETACTION_INVALIDIMPORT As String = "RepatAssetAction_InvalidImport"
+
+    ''' <summary>
+    ''' Each grid button value is its grid value upper-cased, then an underscore and the action. For
+    ''' example "RepatAssetActionFileGrid" gives REPATASSETACTIONFILEGRID_DOWNLOADFILEBUTTON.
+    ''' </summary>
+    Public Const REPATASSETACTIONFILEGRID As String = "RepatAssetActionFileGrid"
+    Public Const SALESORDERLINEGRID As String = "SalesOrderLineGrid"
+    Public Const REPATASSETACTION_VALIDIMPORTGRID As String = "RepatAssetAction_ValidImportGrid"
+    Public Const REPATASSETACTION_INVALIDIMPORTGRID As String = "RepatAssetAction_InvalidImportGrid"
+
+    ''' <summary>
+    ''' This value carries no tab or grid prefix, unlike the import buttons below.
+    ''' </summary>
+    Public Const CANCELIMPORTBUTTON As String = "CANCELIMPORTBUTTON"
+
+    Public Const REPATASSETACTIONFILEGRID_DOWNLOADFILEBUTTON As String = "REPATASSETACTIONFILEGRID_DOWNLOADFILEBUTTON"
+    Public Const REPATASSETACTIONFILEGRID_VIEWFILEBUTTON As String = "REPATASSETACTIONFILEGRID_VIEWFILEBUTTON"
+    Public Const REPATASSETACTIONFILEGRID_DELETEBUTTON As String = "REPATASSETACTIONFILEGRID_DELETEBUTTON"
+
+    Public Const REPATASSETACTION_VALIDIMPORT_COMMITIMPORTBUTTON As String = "REPATASSETACTION_VALIDIMPORT_COMMITIMPORTBUTTON"
+
+    Public Const REPATASSETACTION_INVALIDIMPORT_EXPORTREPATASSETACTIONIMPORTBUTTON As String = "REPATASSETACTION_INVALIDIMPORT_EXPORTREPATASSETACTIONIMPORTBUTTON"
+    Public Const REPATASSETACTION_INVALIDIMPORT_DISCARDINVALIDROWSBUTTON As String = "REPATASSETACTION_INVALIDIMPORT_DISCARDINVALIDROWSBUTTON"
+
+    Public Const REPATASSETACTION_INVALIDIMPORTGRID_EDITREPATASSETBUTTON As String = "REPATASSETACTION_INVALIDIMPORTGRID_EDITREPATASSETBUTTON"
+
+End Module
+End Namespace

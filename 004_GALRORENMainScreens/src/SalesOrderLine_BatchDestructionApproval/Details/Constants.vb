@@ -1,0 +1,24 @@
+Namespace SalesOrderLine_BatchDestructionApproval.Details
+Module Constants
+
+    Public Const FILTER_DATA As String = "FILTER_DATA"
+
+    Public Const TAB_MAIN As String = "Main"
+    Public Const GRID As String = "Grid"
+
+    ''' <summary>
+    ''' These three have no prefix. The add button carries MAIN_ and the edit buttons carry GRID_.
+    ''' </summary>
+    Public Const VIEWSALESORDERLINE_BATCHDESTRUCTIONBUTTON As String = "VIEWSALESORDERLINE_BATCHDESTRUCTIONBUTTON"
+    
+
+    Public Const EDITEXCELIMPORT_DESTRUCTIONAPPROVALBUTTON As String = "EDITEXCELIMPORT_DESTRUCTIONAPPROVALBUTTON"
+    Public Const EDITDESTRUCTIONAPPROVALIMPORTBUTTON As String = "EDITDESTRUCTIONAPPROVALIMPORTBUTTON"
+
+    Public Const MAIN_ADDSALESORDERLINE_BATCHDESTRUCTIONAPPROVALBUTTON As String = "MAIN_ADDSALESORDERLINE_BATCHDESTRUCTIONAPPROVALBUTTON"
+
+    Public Const GRID_EDITASSETBUTTON As String = "GRID_EDITASSETBUTTON"
+    Public Const GRID_EDITSALESORDERBUTTON As String = "GRID_EDITSALESORDERBUTTON"
+   
+End Module
+End Namespace

@@ -1,0 +1,19 @@
+Namespace SalesOrderLine_ForeignAssetConfirmedSummary.List
+Module Constants
+
+    Public Const TAB_GRID As String = "Grid"
+    Public Const GRID As String = "Grid"
+
+    ''' <summary>
+    ''' This module has no FILTER_DATA, unlike the other list modules. The all-clients value lacks
+    ''' the GRID_ prefix, while its per-row counterpart below carries it.
+    ''' </summary>
+    Public Const FOREIGNASSETORIGINATORCLIENTEMAILER_ALLCLIENTSBUTTON As String = "FOREIGNASSETORIGINATORCLIENTEMAILER_ALLCLIENTSBUTTON"
+    Public Const GRID_FOREIGNASSETORIGINATORCLIENTEMAILERBUTTON As String = "GRID_FOREIGNASSETORIGINATORCLIENTEMAILERBUTTON"
+
+    Public Const GRID_VIEWSALESORDERLINE_FOREIGNASSETCONFIRMEDDISPATCHBUTTON As String = "GRID_VIEWSALESORDERLINE_FOREIGNASSETCONFIRMEDDISPATCHBUTTON"
+    Public Const GRID_VIEWSALESORDERLINE_FOREIGNASSETCONFIRMEDBREAKDOWNBUTTON As String = "GRID_VIEWSALESORDERLINE_FOREIGNASSETCONFIRMEDBREAKDOWNBUTTON"
+    Public Const GRID_EDITCLIENTBUTTON As String = "GRID_EDITCLIENTBUTTON"
+
+End Module
+End Namespace

@@ -1,0 +1,16 @@
+Namespace SalesOrderLine_ForeignAssetDecisionReview.List
+
+    Module Constants
+
+        Public Const FILTER_DATA As String = "FILTER_DATA"
+        ''' <summary>
+        ''' TAB_GRID and GRID share the value "Grid", so a lookup by string cannot tell the tab from
+        ''' the grid.
+        ''' </summary>
+        Public Const TAB_GRID As String = "Grid"
+        Public Const GRID As String = "Grid"
+        Public Const GRID_EDITASSETBUTTON As String = "GRID_EDITASSETBUTTON"
+
+    End Module
+
+End Namespace

@@ -1,0 +1,15 @@
+Imports RalnoRo.WinForms.Interfaces
+
+Namespace SalesOrderLine_MissingFileRefID.List
+Public Class SpawnParameters
+  Implements ISpawnParameters
+
+  ''' <summary>
+  ''' Both flags start False unless the caller sets them.
+  ''' </summary>
+  Public Property HasSpawnCallValue As Boolean = False
+
+  Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+
+End Class
+End Namespace

@@ -1,0 +1,18 @@
+Namespace SalesOrder_Delivery.Editor
+
+  ''' <summary>
+  ''' Read-only snapshot from GetState. Exactly one of Add and Edit is True.
+  ''' </summary>
+  Public Structure State
+
+    Public ReadOnly Property Add As Boolean
+    Public ReadOnly Property Edit As Boolean
+
+    Public Sub New(Add As Boolean, Edit As Boolean)
+      _Add = Add
+      _Edit = Edit
+    End Sub
+
+  End Structure
+
+End Namespace

@@ -1,0 +1,12 @@
+Namespace StockLocation_Complete.Editor
+
+    ''' <summary>
+    ''' Single-tab editor keyed "Main".
+    ''' </summary>
+    Module Constants
+
+        Public Const TAB_MAIN As String = "Main"
+
+    End Module
+
+End Namespace

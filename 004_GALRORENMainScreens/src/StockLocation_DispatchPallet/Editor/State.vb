@@ -1,0 +1,18 @@
+Namespace StockLocation_DispatchPallet.Editor
+
+    ''' <summary>
+    ''' Built by GetState, which always sets exactly one of Add and Edit to True.
+    ''' </summary>
+    Public Structure State
+
+        Public ReadOnly Property Add As Boolean
+        Public ReadOnly Property Edit As Boolean
+
+        Public Sub New(Add As Boolean, Edit As Boolean)
+            _Add = Add
+            _Edit = Edit
+        End Sub
+
+    End Structure
+
+End Namespace

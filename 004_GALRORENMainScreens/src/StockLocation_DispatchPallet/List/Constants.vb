@@ -1,0 +1,16 @@
+Namespace StockLocation_DispatchPallet.List
+
+    Module Constants
+
+        ''' <summary>
+        ''' TAB_GRID and GRID both hold "Grid", so a lookup by value cannot tell them apart.
+        ''' </summary>
+        Public Const FILTER_DATA As String = "FILTER_DATA"
+        Public Const TAB_GRID As String = "Grid"
+        Public Const GRID As String = "Grid"
+
+        Public Const GRID_EDITSTOCKLOCATION_DISPATCHPALLETBUTTON As String = "GRID_EDITSTOCKLOCATION_DISPATCHPALLETBUTTON"
+
+    End Module
+
+End Namespace

@@ -1,0 +1,16 @@
+Imports RalnoRo.WinForms.Interfaces
+
+Namespace StockLocation_DispatchPallet.List
+''' <summary>
+''' Both flags are False unless the opening screen sets them.
+''' </summary>
+Public Class SpawnParameters
+Implements ISpawnParameters
+#Region "HasSpawnCallValue"
+    Public Property HasSpawnCallValue As Boolean = False
+#End Region
+#Region "HasVisibleFilterSpawnCallValue"
+    Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+#End Region
+End Class
+End Namespace

@@ -1,0 +1,22 @@
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.Helpers
+
+Namespace StockLocation_HandlingUnit.Details
+Module SCREENDATA
+       Public Property CacheItem As Framework.CacheItem
+
+
+        Public Function IsValid() As Boolean
+            If CacheItem Is Nothing Then
+                Return False
+            ElseIf Not APSV.DataLayer.StockLocation_HandlingUnit.CacheExists(CacheItem.CacheItemID) Or Date.Compare(CacheItem.ExpiryDateTime, Date.Now) <= 0 Then
+                ' Clearing makes later calls return False at the Nothing check.
+                CacheItem = Nothing
+                Return False
+            Else
+                Return True
+            End If
+        End Function
+
+End Module
+End Namespace

@@ -1,0 +1,192 @@
+Imports System.ComponentModel
+Imports RalnoRo.WinForms.Constants.View
+Imports RalnoRo.WinForms.Layout.Panels
+Imports RalnoRo.WinForms.Layout.Views
+
+Namespace StockLocation_MoveDeliveryPallet.Editor
+Public Class View
+    Private ReadOnly _cfg As Configuration
+
+    Public Sub New(config As Configuration)
+        _cfg = config
+    End Sub
+
+    Public Function CreateScreen() As LayoutPanel
+        Dim s As New List(Of ViewSection)
+
+        s.Add(New ViewSection With {
+                  .HeightSizeType = SizeType.Absolute,
+                  .Height = 88
+        })
+
+        s(0).AddViewColumn(New ViewColumn With {
+                               .Id = HEADER_PANEL,
+                               .BackColor = MAINFORMSV.ApplicationColor,
+                               .ForeColor = MAINFORMSV.ForeColor,
+                               .Padding = New Padding(10, 10, 10, 10)
+        })
+
+        s(0).ViewColumns(0).AddViewRow(New ViewRow With {
+                                           .HeightSizeType = SizeType.Absolute,
+                                           .Height = 32
+        })
+        s(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {
+                                                          .Control = _cfg.Fields.HeaderPanelTitleLabel,
+                                                          .WidthSizeType = SizeType.Percent,
+                                                          .Width = 100
+        })
+        s(0).ViewColumns(0).AddViewRow(New ViewRow With {
+                                           .HeightSizeType = SizeType.Absolute,
+                                           .Height = 32
+        })
+        s(0).ViewColumns(0).ViewRows(1).ViewCells.Add(New ViewCell With {
+                                                          .Control = _cfg.Fields.HeaderPanelSubTitleLabel,
+                                                          .WidthSizeType = SizeType.Percent,
+                                                          .Width = 100
+        })
+
+        s.Add(New ViewSection)
+        s(1).AddViewColumn(New ViewColumn With {
+                               .Id = CONTENT_PANEL
+        })
+        s(1).ViewColumns(0).AddViewRow(New ViewRow With {
+                                           .ViewCells = New List(Of ViewCell) From {
+                                               New ViewCell With {
+                                               .Control = GetMainPanel,
+                                               .Padding = New Padding(5, 0, 5, 0)
+                                               }
+                                           }
+        })
+
+        Return New LayoutPanel(s) With {.Id = SCREEN_PANEL}
+    End Function
+
+    Private Function GetMainPanel() As Panel
+        Dim s As New List(Of ViewSection)
+
+        s.Add(New ViewSection With {
+                  .HeightSizeType = SizeType.Absolute,
+                  .Height = 136
+        })
+
+        s(0).AddViewColumn(New ViewColumn With {
+                               .WidthSizeType = SizeType.Absolute,
+                               .Width = 400,
+                               .Padding = New Padding(10, 10, 10, 10)
+        })
+
+        s(0).ViewColumns(0).AddViewRow(New ViewRow With {
+                                           .HeightSizeType = SizeType.Absolute,
+                                           .Height = 29
+        })
+        s(0).ViewColumns(0).ViewRows(0).ViewCells.Add(
+            New ViewCell With {
+                .Control = _cfg.Fields.StockLocationNameTextBox_Label,
+                .WidthSizeType = SizeType.Absolute,
+                .Width = 150,
+                .Padding = New Padding(0, 0, 0, 6)
+            })
+        s(0).ViewColumns(0).ViewRows(0).ViewCells.Add(
+            New ViewCell With {
+                .Control = _cfg.Fields.StockLocationNameTextBox,
+                .WidthSizeType = SizeType.Percent,
+                .Width = 100,
+                .Padding = New Padding(0, 0, 0, 6)
+            })
+        s(0).ViewColumns(0).AddViewRow(New ViewRow With {
+                                           .HeightSizeType = SizeType.Absolute,
+                                           .Height = 29
+        })
+        s(0).ViewColumns(0).ViewRows(1).ViewCells.Add(
+            New ViewCell With {
+                .Control = _cfg.Fields.CurrentLocationNameTextBox_Label,
+                .WidthSizeType = SizeType.Absolute,
+                .Width = 150,
+                .Padding = New Padding(0, 0, 0, 6)
+            })
+        s(0).ViewColumns(0).ViewRows(1).ViewCells.Add(
+            New ViewCell With {
+                .Control = _cfg.Fields.CurrentLocationNameTextBox,
+                .WidthSizeType = SizeType.Percent,
+                .Width = 100,
+                .Padding = New Padding(0, 0, 0, 6)
+            })
+        s(0).ViewColumns(0).AddViewRow(New ViewRow With {
+                                           .HeightSizeType = SizeType.Absolute,
+                                           .Height = 29
+        })
+        s(0).ViewColumns(0).ViewRows(2).ViewCells.Add(
+            New ViewCell With {
+                .Control = _cfg.Fields.CurrentParentStockLocationNameTextBox_Label,
+                .WidthSizeType = SizeType.Absolute,
+                .Width = 150,
+                .Padding = New Padding(0, 0, 0, 6)
+            })
+        s(0).ViewColumns(0).ViewRows(2).ViewCells.Add(
+            New ViewCell With {
+                .Control = _cfg.Fields.CurrentParentStockLocationNameTextBox,
+                .WidthSizeType = SizeType.Percent,
+                .Width = 100,
+                .Padding = New Padding(0, 0, 0, 6)
+            })
+        s(0).ViewColumns(0).AddViewRow(New ViewRow With {
+                                           .HeightSizeType = SizeType.Absolute,
+                                           .Height = 29
+        })
+        s(0).ViewColumns(0).ViewRows(3).ViewCells.Add(
+            New ViewCell With {
+                .Control = _cfg.Fields.ParentStockLocationNameTextBox_Label,
+                .WidthSizeType = SizeType.Absolute,
+                .Width = 150,
+                .Padding = New Padding(0, 0, 0, 6)
+            })
+        s(0).ViewColumns(0).ViewRows(3).ViewCells.Add(
+            New ViewCell With {
+                .Control = _cfg.Fields.ParentStockLocationNameTextBox,
+                .WidthSizeType = SizeType.Percent,
+                .Width = 100,
+                .Padding = New Padding(0, 0, 0, 6)
+            })
+
+        'Footer Panel
+        s.Add(New ViewSection With {
+                  .HeightSizeType = SizeType.Absolute,
+                  .Height = 55
+        })
+
+        s(1).AddViewColumn(New ViewColumn With {
+                               .Padding = New Padding(5, 0, 5, 10)
+        })
+
+        s(1).ViewColumns(0).AddViewRow(New ViewRow With {
+                                           .HeightSizeType = SizeType.Absolute,
+                                           .Height = 5
+        })
+
+        s(1).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {
+                                                          .Control = New RalnoRo.WinForms.Controls.Separators.Separator
+        })
+
+        s(1).ViewColumns(0).AddViewRow(New ViewRow With {
+                                           .HeightSizeType = SizeType.Absolute,
+                                           .Height = 40
+        })
+
+        s(1).ViewColumns(0).ViewRows(1).ViewCells.Add(New ViewCell)
+        s(1).ViewColumns(0).ViewRows(1).ViewCells.Add(New ViewCell With {
+                                                          .Control = _cfg.Fields.MainCancelButton,
+                                                          .WidthSizeType = SizeType.Absolute,
+                                                          .Width = 100,
+                                                          .Padding = New Padding(0, 10, 10, 0)
+        })
+        s(1).ViewColumns(0).ViewRows(1).ViewCells.Add(New ViewCell With {
+                                                          .Control = _cfg.Fields.MainSaveButton,
+                                                          .WidthSizeType = SizeType.Absolute,
+                                                          .Width = 100,
+                                                          .Padding = New Padding(0, 10, 0, 0)
+        })
+
+        Return New Panel(s)
+    End Function
+End Class
+End Namespace

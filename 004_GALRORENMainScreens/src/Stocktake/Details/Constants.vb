@@ -1,0 +1,115 @@
+Namespace Stocktake.Details
+
+    Module Constants
+
+        ''' <summary>
+        ''' Every tab except Main has a grid whose value is the tab value plus "Grid", e.g.
+        ''' "StocktakeItem" becomes "StocktakeItemGrid".
+        ''' </summary>
+        Public Const TAB_MAIN As String = "Main"
+        ''' <summary>
+        ''' "StocktakeAsset" is a prefix of "StocktakeAssetAudit", and "StocktakeStockLocation" of
+        ''' both StocktakeStockLocation_ values. Any match by prefix on these values or on the
+        ''' constant names would catch more than one tab.
+        ''' </summary>
+        Public Const TAB_STOCKTAKEASSETAUDIT As String = "StocktakeAssetAudit"
+        Public Const TAB_STOCKTAKESTOCKLOCATION As String = "StocktakeStockLocation"
+        Public Const TAB_STOCKTAKESTOCKLOCATION_STOCKCAGE As String = "StocktakeStockLocation_StockCage"
+        Public Const TAB_STOCKTAKESTOCKLOCATION_DISPATCHPALLET As String = "StocktakeStockLocation_DispatchPallet"
+        Public Const TAB_STOCKTAKEITEM As String = "StocktakeItem"
+        Public Const TAB_STOCKTAKEASSET As String = "StocktakeAsset"
+        Public Const TAB_MOVEMENT As String = "Movement"
+        Public Const TAB_STOCKLOCATIONMOVEMENT As String = "StockLocationMovement"
+
+        Public Const STOCKTAKEASSETAUDITGRID As String = "StocktakeAssetAuditGrid"
+        Public Const STOCKTAKESTOCKLOCATIONGRID As String = "StocktakeStockLocationGrid"
+        Public Const STOCKTAKESTOCKLOCATION_STOCKCAGEGRID As String = "StocktakeStockLocation_StockCageGrid"
+        Public Const STOCKTAKESTOCKLOCATION_DISPATCHPALLETGRID As String = "StocktakeStockLocation_DispatchPalletGrid"
+        Public Const STOCKTAKEITEMGRID As String = "StocktakeItemGrid"
+        Public Const STOCKTAKEASSETGRID As String = "StocktakeAssetGrid"
+        Public Const MOVEMENTGRID As String = "MovementGrid"
+        Public Const STOCKLOCATIONMOVEMENTGRID As String = "StockLocationMovementGrid"
+
+        ''' <summary>
+        ''' These two keys carry no tab or grid prefix, unlike every other button key in this
+        ''' module.
+        ''' </summary>
+        Public Const COMPLETESTOCKTAKEBUTTON As String = "COMPLETESTOCKTAKEBUTTON"
+        Public Const STOCKTAKE_CANCELBUTTON As String = "STOCKTAKE_CANCELBUTTON"
+
+        ''' <summary>
+        ''' STOCKTAKEASSETAUDIT_ keys group with the tab. STOCKTAKEASSETAUDITGRID_ keys group with
+        ''' its grid.
+        ''' </summary>
+        Public Const STOCKTAKEASSETAUDIT_EDITEXCELIMPORT_STOCKTAKEASSETAUDITBUTTON As String = "STOCKTAKEASSETAUDIT_EDITEXCELIMPORT_STOCKTAKEASSETAUDITBUTTON"
+        Public Const STOCKTAKEASSETAUDIT_EDITSTOCKTAKEASSETAUDITBUTTON As String = "STOCKTAKEASSETAUDIT_EDITSTOCKTAKEASSETAUDITBUTTON"
+        Public Const STOCKTAKEASSETAUDITGRID_EDITASSETBUTTON As String = "STOCKTAKEASSETAUDITGRID_EDITASSETBUTTON"
+        Public Const STOCKTAKEASSETAUDITGRID_EDITSTOCKLOCATION_STOCKCAGEBUTTON As String = "STOCKTAKEASSETAUDITGRID_EDITSTOCKLOCATION_STOCKCAGEBUTTON"
+        ''' <summary>
+        ''' "STOCKCAGERESORT" here and "STOCKCAGE_RESORT" on the asset grid are spelled differently,
+        ''' so the two keys are different strings.
+        ''' </summary>
+        Public Const STOCKTAKEASSETAUDITGRID_EDITSTOCKLOCATION_STOCKCAGERESORTBUTTON As String = "STOCKTAKEASSETAUDITGRID_EDITSTOCKLOCATION_STOCKCAGERESORTBUTTON"
+        Public Const STOCKTAKEASSETAUDITGRID_VIEWPHOTOBUTTON As String = "STOCKTAKEASSETAUDITGRID_VIEWPHOTOBUTTON"
+
+        Public Const STOCKTAKESTOCKLOCATIONGRID_VIEWSTOCKTAKEITEMSBUTTON As String = "STOCKTAKESTOCKLOCATIONGRID_VIEWSTOCKTAKEITEMSBUTTON"
+        ''' <summary>
+        ''' Each of the three stock location grids has its own delete key with a distinct value.
+        ''' </summary>
+        Public Const STOCKTAKESTOCKLOCATIONGRID_DELETEBUTTON As String = "STOCKTAKESTOCKLOCATIONGRID_DELETEBUTTON"
+        ''' <summary>
+        ''' Prefixed STOCKTAKESTOCKLOCATION_STOCKCAGE_ without GRID, so its value matches none of
+        ''' the STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_ keys below.
+        ''' </summary>
+        Public Const STOCKTAKESTOCKLOCATION_STOCKCAGE_VIEWSTOCKTAKE_STOCKTAKESTOCKLOCATIONBUTTON As String = "STOCKTAKESTOCKLOCATION_STOCKCAGE_VIEWSTOCKTAKE_STOCKTAKESTOCKLOCATIONBUTTON"
+
+        Public Const STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_VIEWSTOCKTAKEASSETBUTTON As String = "STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_VIEWSTOCKTAKEASSETBUTTON"
+        Public Const STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_DELETEBUTTON As String = "STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_DELETEBUTTON"
+        Public Const STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_EDITSTOCKLOCATION_STOCKCAGEBUTTON As String = "STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_EDITSTOCKLOCATION_STOCKCAGEBUTTON"
+        ''' <summary>
+        ''' Plain and temporary stock cage edits are separate keys on the same grid.
+        ''' </summary>
+        Public Const STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_EDITSTOCKLOCATION_TEMPSTOCKCAGEBUTTON As String = "STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_EDITSTOCKLOCATION_TEMPSTOCKCAGEBUTTON"
+        Public Const STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_PRINTLABELBUTTON As String = "STOCKTAKESTOCKLOCATION_STOCKCAGEGRID_PRINTLABELBUTTON"
+
+        Public Const STOCKTAKESTOCKLOCATION_DISPATCHPALLETGRID_EDITSTOCKLOCATION_DISPATCHPALLETBUTTON As String = "STOCKTAKESTOCKLOCATION_DISPATCHPALLETGRID_EDITSTOCKLOCATION_DISPATCHPALLETBUTTON"
+        Public Const STOCKTAKESTOCKLOCATION_DISPATCHPALLETGRID_VIEWSTOCKTAKEASSETBUTTON As String = "STOCKTAKESTOCKLOCATION_DISPATCHPALLETGRID_VIEWSTOCKTAKEASSETBUTTON"
+        Public Const STOCKTAKESTOCKLOCATION_DISPATCHPALLETGRID_DELETEBUTTON As String = "STOCKTAKESTOCKLOCATION_DISPATCHPALLETGRID_DELETEBUTTON"
+
+        ''' <summary>
+        ''' STOCKTAKEITEM_ keys group with the item tab. STOCKTAKEITEMGRID_ keys group with its
+        ''' grid.
+        ''' </summary>
+        Public Const STOCKTAKEITEM_EDITSTOCKTAKEITEMBUTTON As String = "STOCKTAKEITEM_EDITSTOCKTAKEITEMBUTTON"
+        Public Const STOCKTAKEITEM_EXPORTSTOCKTAKEITEMTOEXCELBUTTON As String = "STOCKTAKEITEM_EXPORTSTOCKTAKEITEMTOEXCELBUTTON"
+
+        Public Const STOCKTAKEITEMGRID_EDITSTOCKLOCATION_HANDLINGUNITBUTTON As String = "STOCKTAKEITEMGRID_EDITSTOCKLOCATION_HANDLINGUNITBUTTON"
+
+        ''' <summary>
+        ''' STOCKTAKEASSET_ is also the start of STOCKTAKEASSETAUDIT_, so only the full value
+        ''' separates these keys from the audit ones.
+        ''' </summary>
+        Public Const STOCKTAKEASSET_EDITSTOCKTAKEASSETBUTTON As String = "STOCKTAKEASSET_EDITSTOCKTAKEASSETBUTTON"
+        Public Const STOCKTAKEASSET_EXPORTSTOCKTAKEASSETTOEXCELBUTTON As String = "STOCKTAKEASSET_EXPORTSTOCKTAKEASSETTOEXCELBUTTON"
+
+        Public Const STOCKTAKEASSETGRID_EDITASSETBUTTON As String = "STOCKTAKEASSETGRID_EDITASSETBUTTON"
+        ''' <summary>
+        ''' Four stock cage edit keys on one grid: plain, expected, resort and temp, each a distinct
+        ''' value.
+        ''' </summary>
+        Public Const STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGEBUTTON As String = "STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGEBUTTON"
+        Public Const STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGE_EXPECTEDBUTTON As String = "STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGE_EXPECTEDBUTTON"
+        Public Const STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGE_RESORTBUTTON As String = "STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGE_RESORTBUTTON"
+        Public Const STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGE_TEMPBUTTON As String = "STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGE_TEMPBUTTON"
+        Public Const STOCKTAKEASSETGRID_VIEWPHOTOBUTTON As String = "STOCKTAKEASSETGRID_VIEWPHOTOBUTTON"
+
+        ''' <summary>
+        ''' Each movement tab has one export key and no row keys for its grid.
+        ''' </summary>
+        Public Const MOVEMENT_EXPORTMOVEMENTTOEXCELBUTTON As String = "MOVEMENT_EXPORTMOVEMENTTOEXCELBUTTON"
+
+        Public Const STOCKLOCATIONMOVEMENT_EXPORTSTOCKLOCATIONMOVEMENTTOEXCELBUTTON As String = "STOCKLOCATIONMOVEMENT_EXPORTSTOCKLOCATIONMOVEMENTTOEXCELBUTTON"
+
+    End Module
+
+End Namespace

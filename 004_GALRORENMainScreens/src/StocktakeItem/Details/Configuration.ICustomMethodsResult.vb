@@ -1,0 +1,7 @@
+Namespace StocktakeItem.Details
+  Partial Public Class Configuration
+
+
+  End Class
+
+End Namespace

@@ -1,0 +1,22 @@
+Namespace StocktakeItem.Details
+Module Constants
+    ''' <summary>
+    ''' FILTER_DATA holds the same value in several screens' modules; only the namespace separates
+    ''' them.
+    ''' </summary>
+    Public Const FILTER_DATA = "FILTER_DATA"
+    Public Const TAB_STOCKTAKEITEM = "StocktakeItem"
+    Public Const STOCKTAKEITEMGRID = "StocktakeItemGrid"
+    Public Const ADDSTOCKTAKEITEMBUTTON = "ADDSTOCKTAKEITEMBUTTON"
+
+    Public Const EDITSTOCKTAKESTOCKLOCATION_STOCKLOCATIONCOMPLETEBUTTON = "EDITSTOCKTAKESTOCKLOCATION_STOCKLOCATIONCOMPLETEBUTTON"
+
+    ''' <summary>
+    ''' Its value differs from ADDSTOCKTAKEITEMBUTTON only by the grid prefix.
+    ''' </summary>
+    Public Const STOCKTAKEITEMGRID_ADDSTOCKTAKEITEMBUTTON = "STOCKTAKEITEMGRID_ADDSTOCKTAKEITEMBUTTON"
+
+    Public Const STOCKTAKEITEMGRID_EDITSTOCKLOCATION_HANDLINGUNITBUTTON = "STOCKTAKEITEMGRID_EDITSTOCKLOCATION_HANDLINGUNITBUTTON"
+    Public Const STOCKTAKEITEMGRID_DELETEBUTTON = "STOCKTAKEITEMGRID_DELETEBUTTON"
+End Module
+End Namespace
