@@ -23,7 +23,7 @@ Public Module StyleDefaults
     Public Const FOOTERFONTSIZE As Double = 7.0
 
 
-    Public ReadOnly BORDERTYPE As BorderType = BorderType.Dashed
+    Public ReadOnly BORDERTYPE As Telerik.Reporting.Drawing.BorderType = Telerik.Reporting.Drawing.BorderType.Dashed
     Public ReadOnly BORDERCOLOR As System.Drawing.Color = System.Drawing.Color.Black
 End Module
 End Namespace

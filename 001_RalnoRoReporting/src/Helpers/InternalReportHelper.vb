@@ -69,26 +69,26 @@ Namespace Helpers
                 textBox.Size = New Telerik.Reporting.Drawing.SizeU(textBox.Height - Telerik.Reporting.Drawing.Unit.Pixel(CInt(presentationItem.FontSize)), textBox.Height - Telerik.Reporting.Drawing.Unit.Pixel(CInt(presentationItem.FontSize)))
                 ' A check box forces anchoring off and a full border, regardless of the arguments.
                 anchoring = False
-                textBox.Style.BorderStyle.Left = BorderType.Default
-                textBox.Style.BorderStyle.Right = BorderType.Default
-                textBox.Style.BorderStyle.Top = BorderType.Default
-                textBox.Style.BorderStyle.Bottom = BorderType.Default
+                textBox.Style.BorderStyle.Left = Telerik.Reporting.Drawing.BorderType.Solid
+                textBox.Style.BorderStyle.Right = Telerik.Reporting.Drawing.BorderType.Solid
+                textBox.Style.BorderStyle.Top = Telerik.Reporting.Drawing.BorderType.Solid
+                textBox.Style.BorderStyle.Bottom = Telerik.Reporting.Drawing.BorderType.Solid
             End If
 
 
             ' These flags only add borders; none removes a border set by the presentation or the
             ' check box branch.
             If hasVerticalBorders Then
-                textBox.Style.BorderStyle.Left = BorderType.Default
-                textBox.Style.BorderStyle.Right = BorderType.Default
+                textBox.Style.BorderStyle.Left = Telerik.Reporting.Drawing.BorderType.Solid
+                textBox.Style.BorderStyle.Right = Telerik.Reporting.Drawing.BorderType.Solid
             End If
 
             If hasTopBorder Then
-                textBox.Style.BorderStyle.Top = BorderType.Default
+                textBox.Style.BorderStyle.Top = Telerik.Reporting.Drawing.BorderType.Solid
             End If
 
             If hasBottomBorder Then
-                textBox.Style.BorderStyle.Bottom = BorderType.Default
+                textBox.Style.BorderStyle.Bottom = Telerik.Reporting.Drawing.BorderType.Solid
             End If
             If anchoring Then
                 ' The two anchoring flags are distinct bits, so adding them equals combining them
@@ -175,16 +175,16 @@ Namespace Helpers
             pictureBox.Style.BorderColor.Default = Color.Black
 
             If hasVerticalBorders Then
-                pictureBox.Style.BorderStyle.Left = BorderType.Default
-                pictureBox.Style.BorderStyle.Right = BorderType.Default
+                pictureBox.Style.BorderStyle.Left = Telerik.Reporting.Drawing.BorderType.Solid
+                pictureBox.Style.BorderStyle.Right = Telerik.Reporting.Drawing.BorderType.Solid
             End If
 
             If hasTopBorder Then
-                pictureBox.Style.BorderStyle.Top = BorderType.Default
+                pictureBox.Style.BorderStyle.Top = Telerik.Reporting.Drawing.BorderType.Solid
             End If
 
             If hasBottomBorder Then
-                pictureBox.Style.BorderStyle.Bottom = BorderType.Default
+                pictureBox.Style.BorderStyle.Bottom = Telerik.Reporting.Drawing.BorderType.Solid
             End If
 
             Return pictureBox
@@ -301,7 +301,7 @@ Namespace Helpers
         ''' </summary>
         Friend Function GetDataExpression([field] As String, type As Type, expressionType As ExpressionType, Optional format As String = Nothing, Optional columnType As ColumnType? = Nothing, Optional prefix As String = "") As String
             'DateTimeEpoch should show the date, while date, datetime and time show the properly formatted time
-            If columnType = RalnoRo.Reporting.Constants.ColumnType._DateTimeEpoch Then [field] += "_ASDATETIME"
+            If columnType = RalnoRo.Reporting.Constants.ColumnType.TimeColumn Then [field] += "_ASDATETIME"
 
             Select Case expressionType
                 Case RalnoRo.Reporting.Constants.ExpressionType.BoundData
@@ -431,10 +431,10 @@ Namespace Helpers
 
             Select Case presentation.BorderType
                 Case BorderType.All
-                    style.BorderStyle.Bottom = BorderType.Default
-                    style.BorderStyle.Top = BorderType.Default
-                    style.BorderStyle.Left = BorderType.Default
-                    style.BorderStyle.Right = BorderType.Default
+                    style.BorderStyle.Bottom = Telerik.Reporting.Drawing.BorderType.Solid
+                    style.BorderStyle.Top = Telerik.Reporting.Drawing.BorderType.Solid
+                    style.BorderStyle.Left = Telerik.Reporting.Drawing.BorderType.Solid
+                    style.BorderStyle.Right = Telerik.Reporting.Drawing.BorderType.Solid
             End Select
         End Sub
 

@@ -15,21 +15,21 @@ Namespace Models
         ''' The underlying Data Type the Data not Display Type
         ''' ie Numeric, etc
         ''' </summary>
-        Friend Property Type As Type = GetType(String)
-        Friend Property Format As String = Nothing
+        Friend Property Type As Type = GetType(String) Implements Interfaces.IDataItem.Type
+        Friend Property Format As String = Nothing Implements Interfaces.IDataItem.Format
         ''' <summary>
         ''' The Formatting to apply for this bound Item
         ''' </summary>
         ''' <value>Presentation settings</value>
         ''' <returns>Presentation Settings</returns>
-        Friend Property Presentation As PresentationItem = New PresentationItem
+        Friend Property Presentation As PresentationItem = New PresentationItem Implements Interfaces.IDataItem.Presentation
         ''' <summary>
         ''' An array of Conditional Formatting Rules and matching presentations
         ''' that are applied to this bound item
         ''' </summary>
         ''' <value>Array of Rules</value>
         ''' <returns>Array of Rules</returns>
-        Friend Property ConditionalFormattingRules As List(Of ConditionalFormattingRule) = Nothing
+        Friend Property ConditionalFormattingRules As List(Of ConditionalFormattingRule) = Nothing Implements Interfaces.IDataItem.ConditionalFormattingRules
         ''' <summary>
         ''' An empty string, not Nothing, when unset.
         ''' </summary>

@@ -63,7 +63,7 @@ Namespace Sections
         ''' <summary>
         ''' True for a missing table as well as a table with zero rows.
         ''' </summary>
-        Public ReadOnly Property IsEmpty As Boolean Implements IReportSection.IsEmpty
+        Public ReadOnly Property IsEmpty As Boolean
             Get
                 ' A missing table is checked first, so Rows is only read when DataSource exists.
                 Return _report.DataSource Is Nothing OrElse _report.DataSource.Rows.Count <= 0
@@ -1017,9 +1017,9 @@ Namespace Sections
                             aggregateType = ExpressionType.AggregatedSum
                         Case ColumnSummaryType.Count
                             aggregateType = ExpressionType.AggregatedCount
-                        Case ColumnSummaryType.CountExcludeNull
+                        Case ColumnSummaryType.CountExclNull
                             aggregateType = ExpressionType.AggregatedCountExclNull
-                        Case ColumnSummaryType.Average
+                        Case ColumnSummaryType.Avg
                             aggregateType = ExpressionType.AggregatedAverage
                     End Select
 

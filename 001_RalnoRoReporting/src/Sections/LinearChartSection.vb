@@ -270,10 +270,10 @@ Public Class LinearChartSection
 
     Private Sub StyleGraph()
         If _showBorder Then
-            _linearGraph.Style.BorderStyle.Bottom = BorderType.Solid
-            _linearGraph.Style.BorderStyle.Left = BorderType.Solid
-            _linearGraph.Style.BorderStyle.Top = BorderType.Solid
-            _linearGraph.Style.BorderStyle.Right = BorderType.Solid
+            _linearGraph.Style.BorderStyle.Bottom = Telerik.Reporting.Drawing.BorderType.Solid
+            _linearGraph.Style.BorderStyle.Left = Telerik.Reporting.Drawing.BorderType.Solid
+            _linearGraph.Style.BorderStyle.Top = Telerik.Reporting.Drawing.BorderType.Solid
+            _linearGraph.Style.BorderStyle.Right = Telerik.Reporting.Drawing.BorderType.Solid
             _linearGraph.Style.BorderColor.Bottom = Color.Black
             _linearGraph.Style.BorderColor.Left = Color.Black
             _linearGraph.Style.BorderColor.Top = Color.Black

@@ -297,7 +297,7 @@ Namespace Sections
                 ' caption itself.
                 If Not _listDataItem.Caption.Presentation.FontSize.HasValue Then _listDataItem.Caption.Presentation.FontSize = _fontSize
                 'Create the textbox
-                Dim _captionTextBox = _reportHelper.CreateTextBox(_listDataItem.Caption.Text, listSectionColumn._captionWidth, _listDataItem.Caption.Presentation, horizontalStartPosition:=_horizontalStartPosition, topPosition:=_topPosition, IsVariableHeight:=True, Height:=_listDataItem.Height * _listDataItem.RowSpan)
+                Dim _captionTextBox = _reportHelper.CreateTextBox(_listDataItem.Caption.Text, listSectionColumn._captionWidth, _listDataItem.Caption.Presentation, leftPosition:=_horizontalStartPosition, topPosition:=_topPosition, suppressIncrementingTop:=True, Height:=_listDataItem.Height * _listDataItem.RowSpan)
                 _reportHelper.SetBorders(_captionTextBox.Style, _listDataItem.Caption.Presentation.BorderType)
                 ' Captions are fixed to the row height. Only the data textbox decides how a row
                 ' can grow.
@@ -309,7 +309,7 @@ Namespace Sections
                 ' That path gets no format string and no KeepTogether setting.
                 If Not _isHtml AndAlso Not _listDataItem.isHtml Then
                     'Create the data-textbox
-                    Dim _dataTextbox = _reportHelper.CreateTextBox(_expression, listSectionColumn._dataWidth, _presentationItem, _name, _format, horizontalStartPosition:=_horizontalStartPosition, topPosition:=_topPosition, IsVariableHeight:=False, Height:=_listDataItem.Height * _listDataItem.RowSpan)
+                    Dim _dataTextbox = _reportHelper.CreateTextBox(_expression, listSectionColumn._dataWidth, _presentationItem, _name, _format, leftPosition:=_horizontalStartPosition, topPosition:=_topPosition, suppressIncrementingTop:=False, Height:=_listDataItem.Height * _listDataItem.RowSpan)
                     'Set the borders
                     _dataTextbox.KeepTogether = _isKeepTogether
                     _reportHelper.SetBorders(_dataTextbox.Style, _presentationItem.BorderType)
@@ -319,7 +319,7 @@ Namespace Sections
                     panel.Items.Add(_dataTextbox)
                 Else
                     'Create the data-textbox
-                    Dim _dataTextbox = _reportHelper.CreateHTMLTextBox(_expression, listSectionColumn._dataWidth, _presentationItem, _name, horizontalStartPosition:=_horizontalStartPosition, topPosition:=_topPosition, Height:=_listDataItem.Height * _listDataItem.RowSpan)
+                    Dim _dataTextbox = _reportHelper.CreateHTMLTextBox(_expression, listSectionColumn._dataWidth, _presentationItem, _name, leftPosition:=_horizontalStartPosition, topPosition:=_topPosition, Height:=_listDataItem.Height * _listDataItem.RowSpan)
                     'Set the borders
                     _reportHelper.SetBorders(_dataTextbox.Style, _presentationItem.BorderType)
                     'Apply the conditional formatting

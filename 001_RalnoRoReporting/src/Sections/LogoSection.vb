@@ -96,9 +96,9 @@ Namespace Sections
 
             logosd.Height = New Unit(hbox)
 
-            logosd.Style.BorderStyle.Bottom = BorderType.None
-            logosd.Style.BorderStyle.Left = BorderType.None
-            logosd.Style.BorderStyle.Right = BorderType.None
+            logosd.Style.BorderStyle.Bottom = Telerik.Reporting.Drawing.BorderType.None
+            logosd.Style.BorderStyle.Left = Telerik.Reporting.Drawing.BorderType.None
+            logosd.Style.BorderStyle.Right = Telerik.Reporting.Drawing.BorderType.None
 
             logosd.Style.BorderColor.Bottom = Color.White
             logosd.Style.BorderColor.Left = Color.White
@@ -126,10 +126,10 @@ Namespace Sections
 
             'Add a border if needed 
             If _hasBorder Then
-                logopb.Style.BorderStyle.Top = BorderType.Solid
-                logopb.Style.BorderStyle.Bottom = BorderType.Solid
-                logopb.Style.BorderStyle.Left = BorderType.Solid
-                logopb.Style.BorderStyle.Right = BorderType.Solid
+                logopb.Style.BorderStyle.Top = Telerik.Reporting.Drawing.BorderType.Solid
+                logopb.Style.BorderStyle.Bottom = Telerik.Reporting.Drawing.BorderType.Solid
+                logopb.Style.BorderStyle.Left = Telerik.Reporting.Drawing.BorderType.Solid
+                logopb.Style.BorderStyle.Right = Telerik.Reporting.Drawing.BorderType.Solid
 
                 logopb.Style.BorderColor.Top = _borderColor.Value
                 logopb.Style.BorderColor.Bottom = _borderColor.Value

@@ -36,7 +36,7 @@ Namespace Sections
             ' A single space gives the box content. Left and right anchoring make it stretch with
             ' the section width.
             Dim text As Telerik.Reporting.HtmlTextBox = _reportHelper.CreateHTMLTextBox(" ", _report.Width, , , , , 20, Telerik.Reporting.AnchoringStyles.Left Or Telerik.Reporting.AnchoringStyles.Right)
-            _reportHelper.SetBorders(section.Style, AbstractBorderType.HorizontalLines, New List(Of AbstractBorderType) From {AbstractBorderType.HorizontalLines}, New List(Of BorderType) From {BorderType.Top}, Color.Black)
+            _reportHelper.SetBorders(section.Style, Constants.AbstractBorderType.HorizontalLines, New List(Of Constants.AbstractBorderType) From {Constants.AbstractBorderType.HorizontalLines}, New List(Of Constants.BorderType) From {Constants.BorderType.Top}, Color.Black)
             section.Items.Add(text)
             _report.AddSection(section)
 

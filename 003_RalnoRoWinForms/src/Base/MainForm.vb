@@ -275,11 +275,11 @@ Namespace Base
             ExpandLeftMenu()
         End Sub
 
-        Private Sub ResizeBegin(ByVal sender As Object, ByVal e As EventArgs) Handles Me.ResizeBegin
+        Private Sub MainForm_ResizeBegin(ByVal sender As Object, ByVal e As EventArgs) Handles Me.ResizeBegin
             SuspendDrawing()
         End Sub
 
-        Private Sub ResizeEnd(ByVal sender As Object, ByVal e As EventArgs) Handles Me.ResizeEnd
+        Private Sub MainForm_ResizeEnd(ByVal sender As Object, ByVal e As EventArgs) Handles Me.ResizeEnd
             ResumeDrawing()
         End Sub
 

@@ -14,6 +14,12 @@ Namespace Controls.Base
 
 
         Public Property ControlPermissionHelper As ControlPermissionHelper = New ControlPermissionHelper(Me) Implements IPermissionable.ControlPermissionHelper
+        ''' <summary>The screens' name for ControlPermissionHelper.</summary>
+        Public ReadOnly Property ControlPermissions As ControlPermissionHelper
+            Get
+                Return ControlPermissionHelper
+            End Get
+        End Property
         Public Property IsFilter As Boolean = False Implements IPermissionable.IsFilter
         Public Property DefaultTabStop As Boolean = True
         Public Overridable Shadows Property Font As Font

@@ -1,0 +1,245 @@
+Imports System.Reflection
+Imports RalnoRo.WinForms.Security
+Imports Telerik.WinControls.UI
+
+Namespace Controls.Grids
+
+    ''' <summary>
+    ''' A screen's data grid. Its columns are the GridColumn values of the Shared properties of the
+    ''' columns type given to the constructor; RefreshGrid shows a DataTable's rows. Edits mark it
+    ''' dirty and raise GridChanged; button cells raise ButtonClick with the column name. ErrorData
+    ''' collects rows that failed to save, with SuccessCount and ErrorCount.
+    ''' </summary>
+    Public Class Grid
+        Inherits Base.BaseControl
+
+        Friend ReadOnly TelerikGrid As New BaseGrid With {.Dock = DockStyle.Fill}
+        Private ReadOnly _columnsType As Type
+        Private _columns As New List(Of GridColumn)
+
+        Public Event GridChanged(ByVal sender As Object, ByVal e As EventArgs)
+        Public Event ButtonClick(ByVal sender As Object, ByVal columnName As String)
+        Public Event RowClick(ByVal sender As Object, ByVal e As EventArgs)
+        Public Event RowDoubleClick(ByVal sender As Object, ByVal e As EventArgs)
+        Public Event CellValueChanged(ByVal sender As Object, ByVal columnName As String)
+        Public Event CellEditorInitialised(ByVal sender As Object, ByVal columnName As String)
+
+        Public Sub New(name As String, columnsType As Type, Optional keyColumnName As String = Nothing, Optional designPermissionType As PermissionType? = Nothing,
+                       Optional isInsertable As Boolean = False, Optional isDeletable As Boolean = False, Optional isSortable As Boolean = True,
+                       Optional isMultiSelect As Boolean = False, Optional isEditable As Boolean = False, Optional isFilterable As Boolean = False,
+                       Optional securityGroup As String = Nothing, Optional isGrouping As Boolean = False,
+                       Optional p13 As Object = Nothing, Optional p14 As Object = Nothing, Optional p15 As Object = Nothing,
+                       Optional p16 As Boolean = False, Optional p17 As Boolean = False)
+            Me.Name = name
+            _columnsType = columnsType
+            Me.KeyColumnName = keyColumnName
+            Me.IsInsertable = isInsertable
+            Controls.Add(TelerikGrid)
+            Dock = DockStyle.Fill
+            If designPermissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = designPermissionType.Value
+            If Not String.IsNullOrEmpty(securityGroup) Then ControlPermissionHelper.SecurityGroup = securityGroup
+            AddHandler TelerikGrid.CellValueChanged, AddressOf TelerikGrid_CellValueChanged
+            AddHandler TelerikGrid.CommandCellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent ButtonClick(Me, e.ColumnName)
+            AddHandler TelerikGrid.CellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowClick(Me, e)
+            AddHandler TelerikGrid.CellDoubleClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowDoubleClick(Me, e)
+            AddHandler TelerikGrid.GridControl.EditingControlShowing, Sub(s, e) RaiseEvent CellEditorInitialised(Me, TelerikGrid.GridControl.CurrentCell.OwningColumn.Name)
+        End Sub
+
+        Friend Overrides ReadOnly Property TelerikControl As Telerik.WinControls.RadControl
+            Get
+                Return TelerikGrid
+            End Get
+        End Property
+
+        Public ReadOnly Property KeyColumnName As String
+        Public Property IsInsertable As Boolean
+        Public Property IsDirty As Boolean
+        Public Property IsInitialised As Boolean
+        Public Property Data As DataTable
+        Public Property ErrorData As DataTable
+        Public Property SaveErrorMessage As String
+        Public Property SuccessCount As Integer
+        Public Property ErrorCount As Integer
+
+        Public ReadOnly Property Columns As List(Of GridColumn)
+            Get
+                Return _columns
+            End Get
+        End Property
+
+        Public ReadOnly Property HasError As Boolean
+            Get
+                Return ErrorCount > 0
+            End Get
+        End Property
+
+        Public ReadOnly Property IsSuccess As Boolean
+            Get
+                Return ErrorCount = 0
+            End Get
+        End Property
+
+        Public ReadOnly Property IsPartialSuccess As Boolean
+            Get
+                Return ErrorCount > 0 AndAlso SuccessCount > 0
+            End Get
+        End Property
+
+        Public Sub ResetCounts()
+            SuccessCount = 0
+            ErrorCount = 0
+            SaveErrorMessage = Nothing
+            ErrorData?.Clear()
+        End Sub
+
+        ''' <summary>Reads the columns from the columns type and builds the grid's columns.</summary>
+        Public Sub Initialise()
+            _columns = New List(Of GridColumn)
+            If _columnsType IsNot Nothing Then
+                For Each prop In _columnsType.GetProperties(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static)
+                    Dim column = TryCast(prop.GetValue(Nothing), GridColumn)
+                    If column IsNot Nothing Then _columns.Add(column)
+                Next
+            End If
+            RebuildColumns()
+            IsInitialised = True
+        End Sub
+
+        Private Sub RebuildColumns()
+            TelerikGrid.Columns.Clear()
+            For Each column In _columns
+                Dim telerikColumn As GridViewDataColumn
+                Select Case column.ColumnType
+                    Case ColumnType.CheckBox, ColumnType.Boolean
+                        telerikColumn = New GridViewCheckBoxColumn
+                    Case ColumnType.Button, ColumnType.DropDownButton
+                        telerikColumn = New ButtonGridColumn With {.DefaultText = column.Caption, .UseDefaultText = True}
+                    Case ColumnType.ComboBox
+                        telerikColumn = New ComboBoxGridColumn
+                    Case Else
+                        telerikColumn = New GridViewTextBoxColumn
+                End Select
+                telerikColumn.Name = column.ColumnName
+                telerikColumn.FieldName = column.ColumnName
+                telerikColumn.HeaderText = If(column.ColumnType = ColumnType.Button OrElse column.ColumnType = ColumnType.DropDownButton, "", column.Caption)
+                telerikColumn.Width = If(column.Width, 100)
+                ' Columns without a caption (keys, flags) are not shown.
+                telerikColumn.IsVisible = Not column.IsHidden AndAlso (Not String.IsNullOrEmpty(column.Caption) OrElse column.Width.HasValue) AndAlso column.ColumnType <> ColumnType.ValueCell
+                telerikColumn.ReadOnly = column.IsReadOnly OrElse Not TypeOf telerikColumn Is GridViewCheckBoxColumn AndAlso Not TypeOf telerikColumn Is GridViewComboBoxColumn AndAlso column.ColumnType <> ColumnType.TextBox AndAlso column.ColumnType <> ColumnType.Numeric AndAlso column.ColumnType <> ColumnType.Integer AndAlso column.ColumnType <> ColumnType.Number
+                If TypeOf telerikColumn Is ButtonGridColumn Then telerikColumn.ReadOnly = column.IsReadOnly
+                telerikColumn.PinPosition = column.PinnedPosition
+                telerikColumn.FormatString = column.FormatString
+                telerikColumn.TextAlignment = column.TextAlignment
+                TelerikGrid.Columns.Add(telerikColumn)
+            Next
+            TelerikGrid.BuildColumns()
+        End Sub
+
+        ''' <summary>Shows the rows of the data; the row with the key value is selected again.</summary>
+        Public Sub RefreshGrid(data As DataTable, Optional keyValue As Object = Nothing)
+            If Not IsInitialised Then Initialise()
+            Dim previousKey = If(keyValue, CurrentRow?.Value(If(KeyColumnName, "")))
+            Me.Data = data
+            If ErrorData Is Nothing AndAlso data IsNot Nothing Then ErrorData = data.Clone()
+            TelerikGrid.DataSource = data
+            IsDirty = False
+            If previousKey IsNot Nothing AndAlso KeyColumnName IsNot Nothing Then SelectRow(previousKey)
+        End Sub
+
+        Public Sub Clear()
+            If Data IsNot Nothing Then Data.Clear()
+            IsDirty = False
+        End Sub
+
+        Public ReadOnly Property CurrentRow As GridRow
+            Get
+                Dim index = TelerikGrid.CurrentRowIndex
+                Return If(index < 0, Nothing, New GridRow(Me, index))
+            End Get
+        End Property
+
+        ''' <summary>Selects the row whose key column holds the value.</summary>
+        Public Sub SelectRow(keyValue As Object)
+            If KeyColumnName Is Nothing OrElse keyValue Is Nothing Then Exit Sub
+            For i = 0 To TelerikGrid.RowCount - 1
+                Dim row = TelerikGrid.GetDataRow(i)
+                If row IsNot Nothing AndAlso row.Table.Columns.Contains(KeyColumnName) AndAlso Object.Equals(row(KeyColumnName), keyValue) Then
+                    TelerikGrid.CurrentRowIndex = i
+                    Exit Sub
+                End If
+            Next
+        End Sub
+
+        Public Sub DeleteCurrentRow()
+            Dim row = CurrentRow?.DataRow
+            If row Is Nothing Then Exit Sub
+            row.Delete()
+            IsDirty = True
+            RaiseEvent GridChanged(Me, EventArgs.Empty)
+        End Sub
+
+        Public Sub RepaintCurrentRow()
+            TelerikGrid.InvalidateRow(TelerikGrid.CurrentRowIndex)
+        End Sub
+
+        ''' <summary>Gives a combo column its choices.</summary>
+        Public Sub SetComboData(columnName As String, data As DataTable)
+            Dim column = TryCast(TelerikGrid.Columns.FirstOrDefault(Function(c) c.Name = columnName), ComboBoxGridColumn)
+            If column Is Nothing Then Exit Sub
+            column.data = data
+            column.DataSource = data
+            If data IsNot Nothing AndAlso data.Columns.Count >= 2 Then
+                column.ValueMember = data.Columns(0).ColumnName
+                column.DisplayMember = data.Columns(1).ColumnName
+            End If
+            TelerikGrid.BuildColumns()
+        End Sub
+
+        ''' <summary>Gives every combo column the same choices again.</summary>
+        Public Sub RebindCombo(data As DataTable)
+            For Each column In TelerikGrid.Columns.OfType(Of ComboBoxGridColumn)().ToList()
+                SetComboData(column.Name, data)
+            Next
+        End Sub
+
+        Private Sub TelerikGrid_CellValueChanged(sender As Object, e As GridViewCellEventArgs)
+            If Settings.WFSV.IsSuppressEvents Then Exit Sub
+            IsDirty = True
+            RaiseEvent CellValueChanged(Me, e.ColumnName)
+            RaiseEvent GridChanged(Me, EventArgs.Empty)
+        End Sub
+
+        Public Overrides Property ForeColor As Color
+            Get
+                Return TelerikGrid.ForeColor
+            End Get
+            Set(value As Color)
+                TelerikGrid.ForeColor = value
+            End Set
+        End Property
+
+        Public Overrides Property BackColor As Color
+            Get
+                Return TelerikGrid.GridControl.BackgroundColor
+            End Get
+            Set(value As Color)
+                If value = Color.Transparent OrElse value = Color.Empty Then Exit Property
+                TelerikGrid.GridControl.BackgroundColor = value
+            End Set
+        End Property
+
+        Public Overrides Sub ApplyFullAccess()
+            MyBase.ApplyFullAccess()
+            TelerikGrid.ReadOnly = False
+            TelerikGrid.AllowAddNewRow = IsInsertable
+        End Sub
+
+        Public Overrides Sub ApplyReadOnly()
+            MyBase.ApplyReadOnly()
+            TelerikGrid.ReadOnly = True
+            TelerikGrid.AllowAddNewRow = False
+        End Sub
+
+    End Class
+
+End Namespace

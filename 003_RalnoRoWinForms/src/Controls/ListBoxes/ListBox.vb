@@ -1,0 +1,83 @@
+Imports Telerik.WinControls.UI
+
+Namespace Controls.ListBoxes
+
+    ''' <summary>
+    ''' A list of text items (file paths, names) that can take drops; read-only stops changes.
+    ''' </summary>
+    Public Class ListBox
+        Inherits Base.BaseControl
+
+        Friend ReadOnly TelerikListControl As New RadListControl With {.Dock = DockStyle.Fill}
+
+        Public Sub New()
+            Controls.Add(TelerikListControl)
+            Dock = DockStyle.Fill
+        End Sub
+
+        Friend Overrides ReadOnly Property TelerikControl As Telerik.WinControls.RadControl
+            Get
+                Return TelerikListControl
+            End Get
+        End Property
+
+        ''' <summary>Set by a drag handler to drop the next drop event.</summary>
+        Public Property IsCancelDragEvent As Boolean
+
+        ''' <summary>The texts of the items.</summary>
+        Public ReadOnly Property Items As IEnumerable(Of String)
+            Get
+                Return TelerikListControl.Items.Select(Function(i) i.Text)
+            End Get
+        End Property
+
+        Public Property SelectionMode As SelectionMode
+            Get
+                Return TelerikListControl.SelectionMode
+            End Get
+            Set(value As SelectionMode)
+                TelerikListControl.SelectionMode = value
+            End Set
+        End Property
+
+        Public Overrides Property AllowDrop As Boolean
+            Get
+                Return TelerikListControl.AllowDrop
+            End Get
+            Set(value As Boolean)
+                TelerikListControl.AllowDrop = value
+                MyBase.AllowDrop = value
+            End Set
+        End Property
+
+        Public Sub AddItem(text As String)
+            TelerikListControl.Items.Add(New RadListDataItem(text, TelerikListControl.Items.Count))
+        End Sub
+
+        ''' <summary>Removes every item.</summary>
+        Public Sub ClearUnbound()
+            TelerikListControl.Items.Clear()
+        End Sub
+
+        Public Overrides Property ForeColor As Color
+            Get
+                Return TelerikListControl.ListControl.ForeColor
+            End Get
+            Set(value As Color)
+                TelerikListControl.ListControl.ForeColor = value
+            End Set
+        End Property
+
+        Public Overrides Property BackColor As Color
+            Get
+                Return TelerikListControl.ListControl.BackColor
+            End Get
+            Set(value As Color)
+                If value = Color.Transparent OrElse value = Color.Empty Then Exit Property
+                TelerikListControl.ListControl.BackColor = value
+            End Set
+        End Property
+
+    End Class
+
+End Namespace

@@ -1,0 +1,563 @@
+' Stand-in for Telerik WinControls grid and list controls (not to be had here): RadGridView with
+' its column types, RadDropDownList, RadCheckBox, RadLabel and RadListControl, built on
+' System.Windows.Forms (DataGridView, ComboBox, CheckBox, Label, ListBox).
+Imports System.ComponentModel
+Imports Telerik.WinControls
+Imports Telerik.WinControls.Enumerations
+
+Namespace Telerik.WinControls.UI
+
+    Public Enum PinnedColumnPosition
+        None
+        Left
+        Right
+    End Enum
+
+    ''' <summary>A grid column; the grid shows it as a DataGridView column.</summary>
+    Public Class GridViewDataColumn
+        Public Property Name As String
+        Public Property FieldName As String
+        Public Property HeaderText As String
+        Public Property Width As Integer = 100
+        Public Property IsVisible As Boolean = True
+        Public Overridable Property [ReadOnly] As Boolean
+        Public Property PinPosition As PinnedColumnPosition
+        Public Property FormatString As String
+        Public Property TextAlignment As ContentAlignment = ContentAlignment.MiddleLeft
+        Public Property Tag As Object
+
+        ''' <summary>Builds the Windows Forms column that shows this column.</summary>
+        Protected Friend Overridable Function CreateNativeColumn() As DataGridViewColumn
+            Return New DataGridViewTextBoxColumn
+        End Function
+    End Class
+
+    Public Class GridViewTextBoxColumn
+        Inherits GridViewDataColumn
+    End Class
+
+    Public Class GridViewCheckBoxColumn
+        Inherits GridViewDataColumn
+
+        Protected Friend Overrides Function CreateNativeColumn() As DataGridViewColumn
+            Return New DataGridViewCheckBoxColumn
+        End Function
+    End Class
+
+    Public Class GridViewCommandColumn
+        Inherits GridViewDataColumn
+
+        Public Property DefaultText As String
+        Public Property UseDefaultText As Boolean
+
+        Protected Friend Overrides Function CreateNativeColumn() As DataGridViewColumn
+            Return New DataGridViewButtonColumn With {.Text = DefaultText, .UseColumnTextForButtonValue = UseDefaultText}
+        End Function
+    End Class
+
+    Public Class GridViewComboBoxColumn
+        Inherits GridViewDataColumn
+
+        Public Property DataSource As Object
+        Public Property ValueMember As String
+        Public Property DisplayMember As String
+
+        Protected Friend Overrides Function CreateNativeColumn() As DataGridViewColumn
+            Return New DataGridViewComboBoxColumn With {.DataSource = DataSource, .ValueMember = ValueMember, .DisplayMember = DisplayMember, .DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing}
+        End Function
+    End Class
+
+    Public Class GridViewCellEventArgs
+        Inherits EventArgs
+
+        Public Sub New(rowIndex As Integer, columnName As String)
+            Me.RowIndex = rowIndex
+            Me.ColumnName = columnName
+        End Sub
+
+        Public ReadOnly Property RowIndex As Integer
+        Public ReadOnly Property ColumnName As String
+    End Class
+
+    ''' <summary>
+    ''' A data grid: shows a DataTable's rows in the given columns (pinned columns frozen), sorts
+    ''' by column header, selects whole rows and edits cells that are not read-only.
+    ''' </summary>
+    Public Class RadGridView
+        Inherits RadControl
+
+        Public ReadOnly GridControl As New DataGridView With {
+            .Dock = DockStyle.Fill, .AutoGenerateColumns = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect,
+            .MultiSelect = False, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False, .RowHeadersWidth = 24,
+            .BackgroundColor = SystemColors.Window, .BorderStyle = BorderStyle.None, .EditMode = DataGridViewEditMode.EditOnEnter}
+
+        Public Event CellValueChanged As EventHandler(Of GridViewCellEventArgs)
+        Public Event CommandCellClick As EventHandler(Of GridViewCellEventArgs)
+        Public Event CellDoubleClick As EventHandler(Of GridViewCellEventArgs)
+        Public Event CellClick As EventHandler(Of GridViewCellEventArgs)
+        Public Event CurrentRowChanged As EventHandler
+
+        Private ReadOnly _columns As New List(Of GridViewDataColumn)
+
+        Public Sub New()
+            Controls.Add(GridControl)
+            AddHandler GridControl.CellValueChanged, Sub(s, e) If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then RaiseEvent CellValueChanged(Me, New GridViewCellEventArgs(e.RowIndex, GridControl.Columns(e.ColumnIndex).Name))
+            AddHandler GridControl.CurrentCellDirtyStateChanged, Sub(s, e)
+                                                                     ' Check boxes commit at once, so their change is seen without leaving the cell.
+                                                                     If TypeOf GridControl.CurrentCell Is DataGridViewCheckBoxCell Then GridControl.CommitEdit(DataGridViewDataErrorContexts.Commit)
+                                                                 End Sub
+            AddHandler GridControl.CellContentClick, Sub(s, e)
+                                                         If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso TypeOf GridControl.Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then
+                                                             RaiseEvent CommandCellClick(Me, New GridViewCellEventArgs(e.RowIndex, GridControl.Columns(e.ColumnIndex).Name))
+                                                         End If
+                                                     End Sub
+            AddHandler GridControl.CellDoubleClick, Sub(s, e) If e.RowIndex >= 0 Then RaiseEvent CellDoubleClick(Me, New GridViewCellEventArgs(e.RowIndex, If(e.ColumnIndex >= 0, GridControl.Columns(e.ColumnIndex).Name, Nothing)))
+            AddHandler GridControl.CellClick, Sub(s, e) If e.RowIndex >= 0 Then RaiseEvent CellClick(Me, New GridViewCellEventArgs(e.RowIndex, If(e.ColumnIndex >= 0, GridControl.Columns(e.ColumnIndex).Name, Nothing)))
+            AddHandler GridControl.CurrentCellChanged, Sub(s, e) RaiseEvent CurrentRowChanged(Me, EventArgs.Empty)
+            AddHandler GridControl.DataError, Sub(s, e) e.ThrowException = False
+            AddHandler GridControl.KeyDown, Sub(s, e) OnKeyDown(e)
+            AddHandler GridControl.Leave, Sub(s, e) OnLeave(e)
+        End Sub
+
+        Public ReadOnly Property Columns As IList(Of GridViewDataColumn)
+            Get
+                Return _columns
+            End Get
+        End Property
+
+        Public Property AllowAddNewRow As Boolean
+            Get
+                Return GridControl.AllowUserToAddRows
+            End Get
+            Set(value As Boolean)
+                GridControl.AllowUserToAddRows = value
+            End Set
+        End Property
+
+        Public Property [ReadOnly] As Boolean
+            Get
+                Return GridControl.ReadOnly
+            End Get
+            Set(value As Boolean)
+                GridControl.ReadOnly = value
+                ApplyColumnReadOnly()
+            End Set
+        End Property
+
+        ''' <summary>Builds the shown columns from Columns.</summary>
+        Public Sub BuildColumns()
+            GridControl.Columns.Clear()
+            For Each column In _columns
+                Dim native = column.CreateNativeColumn()
+                native.Name = column.Name
+                native.DataPropertyName = If(column.FieldName, column.Name)
+                native.HeaderText = If(column.HeaderText, column.Name)
+                native.Width = Math.Max(5, column.Width)
+                native.Visible = column.IsVisible
+                native.ReadOnly = column.ReadOnly
+                native.SortMode = If(TypeOf native Is DataGridViewButtonColumn, DataGridViewColumnSortMode.NotSortable, DataGridViewColumnSortMode.Automatic)
+                native.DefaultCellStyle.Alignment = ToCellAlignment(column.TextAlignment)
+                If Not String.IsNullOrEmpty(column.FormatString) Then native.DefaultCellStyle.Format = column.FormatString
+                native.Tag = column
+                GridControl.Columns.Add(native)
+            Next
+            ' Columns pinned left are moved first and frozen.
+            Dim index = 0
+            For Each column In _columns.Where(Function(c) c.PinPosition = PinnedColumnPosition.Left)
+                GridControl.Columns(column.Name).DisplayIndex = index
+                index += 1
+            Next
+            If index > 0 Then GridControl.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DisplayIndex = index - 1).Frozen = True
+            ApplyColumnReadOnly()
+        End Sub
+
+        Private Sub ApplyColumnReadOnly()
+            For Each native As DataGridViewColumn In GridControl.Columns
+                Dim column = TryCast(native.Tag, GridViewDataColumn)
+                If column IsNot Nothing AndAlso Not GridControl.ReadOnly Then native.ReadOnly = column.ReadOnly
+            Next
+        End Sub
+
+        Private Shared Function ToCellAlignment(alignment As ContentAlignment) As DataGridViewContentAlignment
+            Return CType([Enum].Parse(GetType(DataGridViewContentAlignment), alignment.ToString()), DataGridViewContentAlignment)
+        End Function
+
+        Public Property DataSource As Object
+            Get
+                Return GridControl.DataSource
+            End Get
+            Set(value As Object)
+                GridControl.DataSource = value
+            End Set
+        End Property
+
+        Public ReadOnly Property RowCount As Integer
+            Get
+                Return GridControl.Rows.Count
+            End Get
+        End Property
+
+        Public Property CurrentRowIndex As Integer
+            Get
+                Return If(GridControl.CurrentRow Is Nothing, -1, GridControl.CurrentRow.Index)
+            End Get
+            Set(value As Integer)
+                If value < 0 OrElse value >= GridControl.Rows.Count Then Exit Property
+                Dim firstVisible = GridControl.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).FirstOrDefault()
+                If firstVisible Is Nothing Then Exit Property
+                GridControl.CurrentCell = GridControl.Rows(value).Cells(firstVisible.Index)
+                GridControl.Rows(value).Selected = True
+            End Set
+        End Property
+
+        ''' <summary>The data row behind a shown row.</summary>
+        Public Function GetDataRow(rowIndex As Integer) As DataRow
+            If rowIndex < 0 OrElse rowIndex >= GridControl.Rows.Count Then Return Nothing
+            Dim view = TryCast(GridControl.Rows(rowIndex).DataBoundItem, DataRowView)
+            Return view?.Row
+        End Function
+
+        Public Function IsNewRow(rowIndex As Integer) As Boolean
+            Return rowIndex >= 0 AndAlso rowIndex < GridControl.Rows.Count AndAlso GridControl.Rows(rowIndex).IsNewRow
+        End Function
+
+        Public Sub EndEdit()
+            GridControl.EndEdit()
+        End Sub
+
+        Public Sub InvalidateRow(rowIndex As Integer)
+            If rowIndex >= 0 AndAlso rowIndex < GridControl.Rows.Count Then GridControl.InvalidateRow(rowIndex)
+        End Sub
+    End Class
+
+    Public Class RadListDataItem
+        Public Sub New()
+        End Sub
+
+        Public Sub New(text As String, value As Object)
+            Me.Text = text
+            Me.Value = value
+        End Sub
+
+        Public Property Text As String
+        Public Property Value As Object
+        Public Property DataBoundItem As Object
+
+        Public Overrides Function ToString() As String
+            Return Text
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' A drop-down list bound to a DataTable through ValueMember and DisplayMember; typing finds
+    ''' the first matching item.
+    ''' </summary>
+    Public Class RadDropDownList
+        Inherits RadControl
+
+        Public ReadOnly ComboControl As New ComboBox With {.Dock = DockStyle.Fill, .DropDownStyle = ComboBoxStyle.DropDown, .AutoCompleteMode = AutoCompleteMode.SuggestAppend, .AutoCompleteSource = AutoCompleteSource.ListItems, .FlatStyle = FlatStyle.Popup}
+
+        Public Event SelectedValueChanged As EventHandler
+        Public Event SelectedIndexChanged As EventHandler
+
+        Public Sub New()
+            Controls.Add(ComboControl)
+            Height = ComboControl.PreferredHeight
+            AddHandler ComboControl.SelectedIndexChanged, Sub(s, e)
+                                                              RaiseEvent SelectedIndexChanged(Me, e)
+                                                              RaiseEvent SelectedValueChanged(Me, e)
+                                                          End Sub
+            AddHandler ComboControl.KeyDown, Sub(s, e) OnKeyDown(e)
+            AddHandler ComboControl.PreviewKeyDown, Sub(s, e) OnPreviewKeyDown(e)
+            AddHandler ComboControl.Leave, Sub(s, e)
+                                               ' Text that matches no item clears the selection.
+                                               If ComboControl.SelectedIndex < 0 OrElse ComboControl.Text <> ComboControl.GetItemText(ComboControl.SelectedItem) Then
+                                                   Dim found = ComboControl.FindStringExact(ComboControl.Text)
+                                                   ComboControl.SelectedIndex = found
+                                               End If
+                                           End Sub
+            AddHandler ComboControl.MouseClick, Sub(s, e) OnClick(e)
+        End Sub
+
+        Public Property DataSource As Object
+            Get
+                Return ComboControl.DataSource
+            End Get
+            Set(value As Object)
+                ComboControl.DataSource = value
+            End Set
+        End Property
+
+        Public Property ValueMember As String
+            Get
+                Return ComboControl.ValueMember
+            End Get
+            Set(value As String)
+                ComboControl.ValueMember = value
+            End Set
+        End Property
+
+        Public Property DisplayMember As String
+            Get
+                Return ComboControl.DisplayMember
+            End Get
+            Set(value As String)
+                ComboControl.DisplayMember = value
+            End Set
+        End Property
+
+        Public Property SelectedValue As Object
+            Get
+                Return ComboControl.SelectedValue
+            End Get
+            Set(value As Object)
+                If value Is Nothing OrElse value Is DBNull.Value Then
+                    ComboControl.SelectedIndex = -1
+                Else
+                    ComboControl.SelectedValue = value
+                End If
+            End Set
+        End Property
+
+        Public Property SelectedIndex As Integer
+            Get
+                Return ComboControl.SelectedIndex
+            End Get
+            Set(value As Integer)
+                ComboControl.SelectedIndex = value
+            End Set
+        End Property
+
+        Public ReadOnly Property SelectedItem As Object
+            Get
+                Return ComboControl.SelectedItem
+            End Get
+        End Property
+
+        Public Overrides Property Text As String
+            Get
+                Return ComboControl.Text
+            End Get
+            Set(value As String)
+                ComboControl.Text = value
+            End Set
+        End Property
+
+        Public Property [ReadOnly] As Boolean
+            Get
+                Return Not ComboControl.Enabled
+            End Get
+            Set(value As Boolean)
+                ComboControl.Enabled = Not value
+            End Set
+        End Property
+
+        Public Overrides Property BackColor As Color
+            Get
+                Return ComboControl.BackColor
+            End Get
+            Set(value As Color)
+                If value = Color.Transparent OrElse value = Color.Empty Then Exit Property
+                ComboControl.BackColor = value
+            End Set
+        End Property
+
+        Public Overrides Property ForeColor As Color
+            Get
+                Return ComboControl.ForeColor
+            End Get
+            Set(value As Color)
+                ComboControl.ForeColor = value
+            End Set
+        End Property
+
+        Protected Overrides Sub OnGotFocus(e As EventArgs)
+            MyBase.OnGotFocus(e)
+            If Not ComboControl.Focused Then ComboControl.Focus()
+        End Sub
+    End Class
+
+    ''' <summary>A check box with a toggle state (on, off or indeterminate).</summary>
+    Public Class RadCheckBox
+        Inherits RadControl
+
+        Public ReadOnly CheckControl As New CheckBox With {.Dock = DockStyle.Fill}
+
+        Public Event ToggleStateChanged As EventHandler
+
+        Public Sub New()
+            Controls.Add(CheckControl)
+            Height = 20
+            AddHandler CheckControl.CheckStateChanged, Sub(s, e) RaiseEvent ToggleStateChanged(Me, e)
+            AddHandler CheckControl.KeyDown, Sub(s, e) OnKeyDown(e)
+            AddHandler CheckControl.MouseClick, Sub(s, e) OnClick(e)
+        End Sub
+
+        Public Property ToggleState As ToggleState
+            Get
+                Select Case CheckControl.CheckState
+                    Case CheckState.Checked
+                        Return ToggleState.On
+                    Case CheckState.Indeterminate
+                        Return ToggleState.Indeterminate
+                    Case Else
+                        Return ToggleState.Off
+                End Select
+            End Get
+            Set(value As ToggleState)
+                CheckControl.CheckState = If(value = ToggleState.On, CheckState.Checked, If(value = ToggleState.Indeterminate, CheckState.Indeterminate, CheckState.Unchecked))
+            End Set
+        End Property
+
+        Public Property IsThreeState As Boolean
+            Get
+                Return CheckControl.ThreeState
+            End Get
+            Set(value As Boolean)
+                CheckControl.ThreeState = value
+            End Set
+        End Property
+
+        Public Property [ReadOnly] As Boolean
+            Get
+                Return Not CheckControl.Enabled
+            End Get
+            Set(value As Boolean)
+                CheckControl.Enabled = Not value
+            End Set
+        End Property
+
+        Public Overrides Property Text As String
+            Get
+                Return CheckControl.Text
+            End Get
+            Set(value As String)
+                CheckControl.Text = value
+            End Set
+        End Property
+
+        Protected Overrides Sub OnGotFocus(e As EventArgs)
+            MyBase.OnGotFocus(e)
+            If Not CheckControl.Focused Then CheckControl.Focus()
+        End Sub
+    End Class
+
+    ''' <summary>A text label; Orientation.Vertical draws the text turned a quarter.</summary>
+    Public Class RadLabel
+        Inherits RadControl
+
+        Public Property TextAlignment As ContentAlignment = ContentAlignment.MiddleLeft
+        Public Property TextOrientation As Orientation = Orientation.Horizontal
+        Public Property TextWrap As Boolean = True
+
+        Public Sub New()
+            SetStyle(ControlStyles.ResizeRedraw Or ControlStyles.SupportsTransparentBackColor Or ControlStyles.OptimizedDoubleBuffer, True)
+            TabStop = False
+            Height = 18
+        End Sub
+
+        Protected Overrides Sub OnTextChanged(e As EventArgs)
+            MyBase.OnTextChanged(e)
+            Invalidate()
+        End Sub
+
+        Protected Overrides Sub OnPaint(e As PaintEventArgs)
+            MyBase.OnPaint(e)
+            Dim text = System.Text.RegularExpressions.Regex.Replace(If(Me.Text, ""), "<[^>]+>", "")
+            Using brush As New SolidBrush(ForeColor), format As New StringFormat
+                format.Alignment = If(TextAlignment.ToString().EndsWith("Center"), StringAlignment.Center, If(TextAlignment.ToString().EndsWith("Right"), StringAlignment.Far, StringAlignment.Near))
+                format.LineAlignment = If(TextAlignment.ToString().StartsWith("Middle"), StringAlignment.Center, If(TextAlignment.ToString().StartsWith("Bottom"), StringAlignment.Far, StringAlignment.Near))
+                If Not TextWrap Then format.FormatFlags = StringFormatFlags.NoWrap
+                If TextOrientation = Orientation.Vertical Then format.FormatFlags = format.FormatFlags Or StringFormatFlags.DirectionVertical
+                e.Graphics.DrawString(text, Font, brush, ClientRectangle, format)
+            End Using
+        End Sub
+    End Class
+
+    Public Class RadListElement
+        Inherits RadElement
+
+        Public Property AllowDrop As Boolean
+    End Class
+
+    Public Class RadListVisualItem
+        Inherits RadElement
+
+        Public Property Data As RadListDataItem
+    End Class
+
+    ''' <summary>A list of items (RadListDataItem) shown in a ListBox.</summary>
+    Public Class RadListControl
+        Inherits RadControl
+
+        Public ReadOnly ListControl As New ListBox With {.Dock = DockStyle.Fill, .IntegralHeight = False}
+
+        Public Sub New()
+            Controls.Add(ListControl)
+            Items = New RadListItemCollection(ListControl)
+            ListElement = New RadListElement With {.HostControl = ListControl}
+            AddHandler ListControl.MouseDown, Sub(s, e) OnMouseDown(e)
+            AddHandler ListControl.KeyDown, Sub(s, e) OnKeyDown(e)
+            AddHandler ListControl.SelectedIndexChanged, Sub(s, e) RaiseEvent SelectedIndexChanged(Me, e)
+        End Sub
+
+        Public Event SelectedIndexChanged As EventHandler
+
+        Public ReadOnly Property Items As RadListItemCollection
+        Public ReadOnly Property ListElement As RadListElement
+
+        Public Property SelectionMode As SelectionMode
+            Get
+                Return ListControl.SelectionMode
+            End Get
+            Set(value As SelectionMode)
+                ListControl.SelectionMode = value
+            End Set
+        End Property
+
+        Public ReadOnly Property SelectedItems As IEnumerable(Of RadListDataItem)
+            Get
+                Return ListControl.SelectedItems.Cast(Of RadListDataItem)()
+            End Get
+        End Property
+
+        Public Overrides Property AllowDrop As Boolean
+            Get
+                Return ListControl.AllowDrop
+            End Get
+            Set(value As Boolean)
+                ListControl.AllowDrop = value
+            End Set
+        End Property
+    End Class
+
+    Public Class RadListItemCollection
+        Inherits System.Collections.ObjectModel.Collection(Of RadListDataItem)
+
+        Private ReadOnly _list As ListBox
+
+        Public Sub New(list As ListBox)
+            _list = list
+        End Sub
+
+        Public Overloads Function Contains(text As String) As Boolean
+            Return Me.Any(Function(i) i.Text = text)
+        End Function
+
+        Protected Overrides Sub InsertItem(index As Integer, item As RadListDataItem)
+            MyBase.InsertItem(index, item)
+            _list.Items.Insert(index, item)
+        End Sub
+
+        Protected Overrides Sub RemoveItem(index As Integer)
+            MyBase.RemoveItem(index)
+            _list.Items.RemoveAt(index)
+        End Sub
+
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            _list.Items.Clear()
+        End Sub
+    End Class
+
+End Namespace
