@@ -6,6 +6,9 @@ Imports GALROREN.Common.DAL.Framework
 Imports GALROREN.Common.DAL.Constants
 
 Namespace Framework
+''' <summary>
+''' Connection details passed to OpenConn on every silo request.
+''' </summary>
 Public Class AppDBCredentials
   Public Property DatabaseID As Integer?
   Public Property APPNAMESPACE As String

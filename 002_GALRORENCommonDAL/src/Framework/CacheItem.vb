@@ -207,9 +207,9 @@ Public Class CacheItem
 
 #Region "Error Handling"
 
-  Friend Sub Finalise(Optional webUserName As String = Nothing, Optional startTimer As Long? = Nothing,
+  Friend Function Finalise(Optional webUserName As String = Nothing, Optional startTimer As Long? = Nothing,
                       Optional errorMessage As String = Nothing, Optional exception As Exception = Nothing, Optional sqlException As SqlException = Nothing,
-                      Optional isWebUIDRequired As Boolean = False)
+                      Optional isWebUIDRequired As Boolean = False) As CacheItem
     If sqlException IsNot Nothing Then
       '...database exception
       Me.ErrorMessage = sqlException.Message
@@ -263,10 +263,11 @@ Public Class CacheItem
       End If
     ElseIf Me.SelectCommand Is Nothing AndAlso ProcName <> "usp_Permissions_GetDBUser_ForcedLogOut" Then
       '...observation
-      GALROREN.Common.Helpers.GeneralHelpers.LogError(ProcName, GALROREN.Common.Constants.Enums.ErrorTypes.Observation, Nothing, Nothing, Nothing, Nothing, Nothing,
+      GALROREN.Common.Helpers.GeneralHelpers.LogError(ProcName, Constants.Enums.ErrorType.SQLPerformance, Nothing, Nothing, Nothing, Nothing, Nothing,
                                   RowCount, Me.ExecutionTime, Me.ParameterText, webUserName, Nothing, Nothing, Nothing)
     End If
-  End Sub
+    Return Me
+  End Function
 
 #End Region
 

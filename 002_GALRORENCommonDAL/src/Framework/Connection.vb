@@ -100,7 +100,7 @@ Public Class Connection
       Catch ex As Exception
         ConnectionError = ex.Message
         If Me.SuppressFeedback = False AndAlso APSV.HandleError IsNot Nothing Then
-          APSV.HandleError(ex.Message)
+          APSV.HandleError.Invoke(ex.Message)
         End If
         Return False
       End Try

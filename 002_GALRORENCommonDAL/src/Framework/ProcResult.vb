@@ -173,12 +173,12 @@ Namespace Framework
 		''' isWebUIDRequired. Only the first one supplied sets the error. With none of them the call
 		''' counts as a success and is only timed and logged.
 		''' </summary>
-		Friend Sub Finalise(Optional ByVal webUserName As String = Nothing,
+		Friend Function Finalise(Optional ByVal webUserName As String = Nothing,
 		                    Optional ByVal startTimer As Long? = Nothing,
 		                    Optional ByVal errorMessage As String = Nothing,
 		                    Optional ByVal exception As Exception = Nothing,
 		                    Optional ByVal sqlException As SqlException = Nothing,
-		                    Optional ByVal isWebUIDRequired As Boolean = False)
+		                    Optional ByVal isWebUIDRequired As Boolean = False) As ProcResult
 
 			If sqlException IsNot Nothing Then
 				Me.ErrorMessage = sqlException.Message
@@ -243,7 +243,9 @@ Namespace Framework
 				End If
 			End If
 
-		End Sub
+			Return Me
+
+		End Function
 
 		Private Function CleanErrorMessage(ByVal message As String) As String
 			If message Is Nothing Then Return Nothing

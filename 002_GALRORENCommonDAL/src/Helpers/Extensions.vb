@@ -15,6 +15,7 @@ Module Extensions
   ''' <typeparam name="T">Specifies the type of elements in the collection.</typeparam>
   ''' <param name="blockingCollection">The <see cref="BlockingCollection(Of T)"/> to be cleared.</param>
   ''' <exception cref="ArgumentNullException"></exception>
+  <Runtime.CompilerServices.Extension>
   Public Sub Clear(Of T)(ByVal blockingCollection As BlockingCollection(Of T))
     ' // validate parameter
     If blockingCollection Is Nothing Then

@@ -9,7 +9,7 @@ Imports GALROREN.Common.DAL.Framework
 Namespace Helpers
 Public Module ParameterHelper
 
-  Public Function CreateParameter(fieldName As String, sqlType As SqlDbType, direction As ParameterDirection, Optional value As Object = Nothing) As SqlParameter
+  Public Function CreateParameter(fieldName As String, sqlType As SqlDbType, Optional direction As ParameterDirection = ParameterDirection.Input, Optional value As Object = Nothing) As SqlParameter
     Dim result As New SqlParameter With {.ParameterName = $"@{ fieldName }", .Direction = direction}
     result.SqlDbType = sqlType
     If value Is Nothing Then

@@ -89,9 +89,9 @@ Public Class API
                 ' Ticks count 100-nanosecond steps, so two fetches in the same instant can share
                 ' an id.
                 item.CacheItemID = Date.Now.Ticks
-                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(ProcNames.usp_GetApprovalMethod)
-                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(ProcNames.usp_GetApprovalMethod)
-                item.MaxRows = APSV.DataLayer.GetMaxRows(ProcNames.usp_GetApprovalMethod)
+                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22408)
+                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22408)
+                item.MaxRows = APSV.DataLayer.GetMaxRows(22408)
                 Dim dbConn As New Connection
                 Dim dbComm As SqlCommand
                 Dim dbAdapt As New SqlDataAdapter

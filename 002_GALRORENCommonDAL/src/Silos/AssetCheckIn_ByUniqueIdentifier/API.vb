@@ -98,9 +98,9 @@ Namespace Silos.AssetCheckIn_ByUniqueIdentifier
                     returnCacheItem.CacheItemID = Date.Now.Ticks
 
                     ' Load meta data for searches
-                    returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.SILO.AssetCheckIn_ByUniqueIdentifier)
-                    returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.SILO.AssetCheckIn_ByUniqueIdentifier)
-                    returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.SILO.AssetCheckIn_ByUniqueIdentifier)
+                    returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19820)
+                    returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19820)
+                    returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19820)
 
                     ' Create a new connection and dataadapter
                     Dim conn As New Framework.Connection

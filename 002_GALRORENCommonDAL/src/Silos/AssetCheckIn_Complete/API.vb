@@ -93,7 +93,7 @@ Namespace Silos.AssetCheckIn_Complete
                         cmd.CommandType = CommandType.StoredProcedure
                         ' The timeout is read per call from the AssetCheckIn_Complete silo
                         ' settings.
-                        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.SILO.AssetCheckIn_Complete)
+                        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19942)
                         cmd.CommandText = procResult.ProcName
 
                         cmd.Parameters.AddRange(SQLParameters.ToArray)

@@ -130,11 +130,11 @@ Namespace Silos.AssetCheckIn_List
                     returnCacheItem.CacheItemID = Date.Now.Ticks
 
                     ' Load meta data for searches
-                    returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.SILO.AssetCheckIn_List)
-                    returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.SILO.AssetCheckIn_List)
+                    returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19831)
+                    returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19831)
                     ' These settings are read once, when the item is loaded, and stay with the
                     ' cached item.
-                    returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.SILO.AssetCheckIn_List)
+                    returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19831)
 
                     ' Create a new connection and data adapter
                     Dim conn As New Framework.Connection

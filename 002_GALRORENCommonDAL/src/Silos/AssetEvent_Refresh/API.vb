@@ -37,7 +37,7 @@ Public Class API
         Dim sqlParams As New List(Of SqlClient.SqlParameter)
         Dim ErrorMsg As String = Nothing
 
-        Helpers.APSV.LastActivityDateTime = Date.Now
+        Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
         Try
             Dim ProcRet As New ProcResult With {
@@ -50,7 +50,7 @@ Public Class API
             '**** Procedure
 
             '' Show busy cursor
-            Helpers.APSV.ShowDALHourGlass?.Invoke
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke
             With New Connection
                 Dim sqlComm As New SqlClient.SqlCommand
                 Dim start As Long = Date.Now.Ticks
@@ -64,7 +64,7 @@ Public Class API
                     With sqlComm
                         .CommandType = CommandType.StoredProcedure
                         ' A caller-supplied timeout takes precedence over the configured one.
-                        .CommandTimeout = If(OverrideQueryTimeout, Helpers.APSV.DataLayer.GetQueryTimeout(22563))
+                        .CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(22563))
                         .CommandText = ProcRet.ProcName
                         .Parameters.AddRange(sqlParams.ToArray)
                         ' A new buffer on each call keeps messages from an earlier run out of this
@@ -81,7 +81,7 @@ Public Class API
                 Catch sqlException As SqlClient.SqlException
                     ProcRet.Finalise(ErrorMsg, start, sqlException:=sqlException)
                 Catch ex As Exception
-                    ProcRet.Finalise(ErrorMsg, start, ex:=ex)
+                    ProcRet.Finalise(ErrorMsg, start, exception:=ex)
                 Finally
                     ' Set in Finally so messages captured before a failure still reach the caller.
                     ProcRet.Information = _infoMessage
@@ -102,7 +102,7 @@ Public Class API
         Finally
 
             '' Hide busy cursor
-            Helpers.APSV.HideDALHourGlass?.Invoke
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke
 
         End Try
 

@@ -40,7 +40,7 @@ Public Class API
 
         Dim ErrorMsg As String = Nothing
 
-        Helpers.APSV.LastActivityDateTime = Date.Now
+        Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
         Try
 
@@ -57,7 +57,7 @@ Public Class API
                 If item.IsMaxRows Then
 
                     '' Ignore max rows cahed item if the search criteria are narrower (more filtered) than the maximum row set
-                    If Not Helpers.GeneralHelpers.ExactMatch(item.AssetInstanceID, AssetInstanceID) Then
+                    If Not Common.Helpers.GeneralHelpers.ExactMatch(item.AssetInstanceID, AssetInstanceID) Then
                         Continue For
                     End If
                     Response = item
@@ -65,7 +65,7 @@ Public Class API
                 Else
 
                     '' Use the highest non max row cached item that matches search criteria
-                    If Helpers.GeneralHelpers.ExactMatch(item.AssetInstanceID, AssetInstanceID) Then
+                    If Common.Helpers.GeneralHelpers.ExactMatch(item.AssetInstanceID, AssetInstanceID) Then
                         Response = item
                         Exit For
                     End If
@@ -80,9 +80,9 @@ Public Class API
                 With Response
                     ' Current ticks serve as the ID that CacheExists looks up.
                     .CacheItemID = Date.Now.Ticks
-                    .QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(21948)
-                    .CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(21948)
-                    .MaxRows = Helpers.APSV.DataLayer.GetMaxRows(21948)
+                    .QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21948)
+                    .CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(21948)
+                    .MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(21948)
                 End With
 
                 With New Connection
@@ -95,7 +95,7 @@ Public Class API
 
                     Try
                         '' Show busy cursor
-                        Helpers.APSV.ShowDALHourGlass?.Invoke
+                        Common.Helpers.APSV.ShowDALHourGlass?.Invoke
                         If Not .OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                             Throw New Exception(.ConnectionError)
                         End If
@@ -131,7 +131,7 @@ Public Class API
                     Catch sqlException As SqlClient.SqlException
                         Response.Finalise(ErrorMsg, start, sqlException:=sqlException)
                     Catch ex As Exception
-                        Response.Finalise(ErrorMsg, start, ex:=ex)
+                        Response.Finalise(ErrorMsg, start, exception:=ex)
                     Finally
                         .CloseConn()
                         .Dispose()
@@ -151,7 +151,7 @@ Public Class API
             If Response.IsMaxRows Then
                 ' This also runs for a truncated item taken from the cache, on every Get that
                 ' returns it.
-                Helpers.APSV.HandleDALIsMaxRows?.Invoke(Response)
+                Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(Response)
             End If
 
             Return Response
@@ -159,7 +159,7 @@ Public Class API
         Finally
 
             '' Hide busy cursor
-            Helpers.APSV.HideDALHourGlass?.Invoke
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke
 
         End Try
 
@@ -175,7 +175,7 @@ Public Class API
         Dim sqlParams As New List(Of SqlClient.SqlParameter)
         Dim ErrorMsg As String = Nothing
 
-        Helpers.APSV.LastActivityDateTime = Date.Now
+        Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
         Try
 
@@ -192,7 +192,7 @@ Public Class API
             }
 
             '' Show busy cursor
-            Helpers.APSV.ShowDALHourGlass?.Invoke
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke
 
             '' Action procedure
             With New Connection
@@ -204,7 +204,7 @@ Public Class API
                     End If
 
                     sqlComm = New SqlClient.SqlCommand With {.CommandType = CommandType.StoredProcedure,
-                                                             .CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(21932),
+                                                             .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21932),
                                                              .CommandText = ProcRet.ProcName
                                                             }
                     sqlComm.Connection = .Conn
@@ -214,8 +214,8 @@ Public Class API
 
                     ' Only processes that are not web processes save this web-cache expiry entry,
                     ' and only once the delete has run without an exception.
-                    If Not Helpers.APSV.IsWeb Then
-                        Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(21932)
+                    If Not Common.Helpers.APSV.IsWeb Then
+                        Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(21932)
                     End If
 
                     ProcRet.Finalise(ErrorMsg, start)
@@ -223,7 +223,7 @@ Public Class API
                 Catch sqlException As SqlClient.SqlException
                     ProcRet.Finalise(ErrorMsg, start, sqlException:=sqlException)
                 Catch ex As Exception
-                    ProcRet.Finalise(ErrorMsg, start, ex:=ex)
+                    ProcRet.Finalise(ErrorMsg, start, exception:=ex)
                 Finally
                     ' Runs whether or not the delete succeeded.
                     CacheExpiry.ExpireDeleteRelatedCache()
@@ -237,7 +237,7 @@ Public Class API
         Finally
 
             '' Hide busy cursor
-            Helpers.APSV.HideDALHourGlass?.Invoke
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke
 
         End Try
 

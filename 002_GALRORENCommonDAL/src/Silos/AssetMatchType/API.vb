@@ -66,9 +66,9 @@ Public Class API
             ' No valid cachedItem
             If cacheItem.MasterData Is Nothing Then
                 cacheItem.CacheItemID = Date.Now.Ticks
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.Enums.TableID.AssetMatchType)
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.Enums.TableID.AssetMatchType)
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(GALROREN.Common.Enums.TableID.AssetMatchType)
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16134)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16134)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16134)
 
                 Dim conn As New Connection
                 Dim cmd As SqlCommand = Nothing

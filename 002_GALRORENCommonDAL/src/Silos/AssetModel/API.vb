@@ -251,9 +251,9 @@ SetProperties:
                     Catch myex As SqlException
                         ' Add comes after Fill, so an item whose call failed is never cached. The
                         ' Success check below returns it as it is, without ApplyLinq.
-                        MyCache.Finalise(ErrorPosition, HistoryID, Sqlex:=myex)
+                        MyCache.Finalise(ErrorPosition, HistoryID, sqlException:=myex)
                     Catch ex As Exception
-                        MyCache.Finalise(ErrorPosition, HistoryID, ex:=ex)
+                        MyCache.Finalise(ErrorPosition, HistoryID, exception:=ex)
                     Finally
                         ''#### Close and dispose the db connection
                         If DBConnection IsNot Nothing Then
@@ -384,9 +384,9 @@ SetProperties:
                     ''#### Finalise the proc result
                     MyResult.Finalise(ErrorPosition, HistoryID)
                 Catch Sqlex As SqlException
-                    MyResult.Finalise(ErrorPosition, HistoryID, Sqlex:=Sqlex)
+                    MyResult.Finalise(ErrorPosition, HistoryID, sqlException:=Sqlex)
                 Catch ex As Exception
-                    MyResult.Finalise(ErrorPosition, HistoryID, ex:=ex)
+                    MyResult.Finalise(ErrorPosition, HistoryID, exception:=ex)
                 Finally
                     ''#### Expire related cache
                     CacheExpiry.ExpireSaveRelatedCache()
@@ -478,9 +478,9 @@ SetProperties:
                     ''#### Finalise the proc result
                     MyResult.Finalise(ErrorPosition, HistoryID)
                 Catch Sqlex As SqlException
-                    MyResult.Finalise(ErrorPosition, HistoryID, Sqlex:=Sqlex)
+                    MyResult.Finalise(ErrorPosition, HistoryID, sqlException:=Sqlex)
                 Catch ex As Exception
-                    MyResult.Finalise(ErrorPosition, HistoryID, ex:=ex)
+                    MyResult.Finalise(ErrorPosition, HistoryID, exception:=ex)
                 Finally
                     ''#### Expire related cache
                     CacheExpiry.ExpireDeleteRelatedCache()

@@ -66,9 +66,9 @@ Namespace Silos.AssetModel_ForeignAssetDecisionInProgress
                     If IsNothing(cacheitemToUse.MasterData) Then
                         ' The load time in ticks becomes the id that CacheExists looks up.
                         .CacheItemID = DateTime.Now.Ticks
-                        .QueryTimeout = APSV.DataLayer.GetQueryTimeout(AssetModel_CacheExpiry.AssetModel_ForeignAssetDecisionInProgress)
-                        .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(AssetModel_CacheExpiry.AssetModel_ForeignAssetDecisionInProgress)
-                        .MaxRows = APSV.DataLayer.GetMaxRows(AssetModel_CacheExpiry.AssetModel_ForeignAssetDecisionInProgress)
+                        .QueryTimeout = APSV.DataLayer.GetQueryTimeout(20422)
+                        .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20422)
+                        .MaxRows = APSV.DataLayer.GetMaxRows(20422)
                         Dim connection As New DAL.Framework.Connection()
                         Dim command As SqlClient.SqlCommand
                         Dim da As New SqlClient.SqlDataAdapter, dt As New DataTable

@@ -69,9 +69,9 @@ Namespace Silos.AssetModel_InclAllModels
                     If IsNothing(cacheitemToUse.MasterData) Then
                         ' The load time in ticks becomes the id that CacheExists looks up.
                         .CacheItemID = DateTime.Now.Ticks
-                        .QueryTimeout = APSV.DataLayer.GetQueryTimeout(AssetModel_CacheExpiry.AssetModel_InclAllModels)
-                        .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(AssetModel_CacheExpiry.AssetModel_InclAllModels)
-                        .MaxRows = APSV.DataLayer.GetMaxRows(AssetModel_CacheExpiry.AssetModel_InclAllModels)
+                        .QueryTimeout = APSV.DataLayer.GetQueryTimeout(20604)
+                        .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20604)
+                        .MaxRows = APSV.DataLayer.GetMaxRows(20604)
                         Dim connection As New DAL.Framework.Connection()
                         Dim command As SqlClient.SqlCommand
                         Dim da As New SqlClient.SqlDataAdapter, dt As New DataTable

@@ -76,9 +76,9 @@ Namespace Silos.AssetPreCheckIn
                     p.CacheItemID = DateTime.Now.Ticks
                     ' Timeout, expiry and row limit are read on every miss, so changed settings
                     ' apply to the next load without a restart.
-                    p.QueryTimeout = APSV.DataLayer.GetQueryTimeout(DBItemsEnum.AssetPreCheckIn)
-                    p.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(DBItemsEnum.AssetPreCheckIn)
-                    p.MaxRows = APSV.DataLayer.GetMaxRows(DBItemsEnum.AssetPreCheckIn)
+                    p.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21980)
+                    p.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21980)
+                    p.MaxRows = APSV.DataLayer.GetMaxRows(21980)
 
                     Dim conn As New Connection
                     Dim cmd As SqlCommand
@@ -211,7 +211,7 @@ Namespace Silos.AssetPreCheckIn
                     cmd = New SqlCommand With {
                         .Connection = conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(DBItemsEnum.SaveAssetPreCheckIn),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21982),
                         .CommandText = procResult.ProcName
                     }
                     cmd.Parameters.AddRange(params.ToArray)
@@ -229,7 +229,7 @@ Namespace Silos.AssetPreCheckIn
                     'Should we cache this object?
                     If Not APSV.IsWeb Then
                         ' Only non-web instances record the save here.
-                        APSV.DataLayer.DBWebCacheExpiry.Save(DBItemsEnum.SaveAssetPreCheckIn)
+                        APSV.DataLayer.DBWebCacheExpiry.Save(21982)
                     End If
 
                     procResult.Finalise(errorLogID, startTicks)
@@ -289,7 +289,7 @@ Namespace Silos.AssetPreCheckIn
                     cmd = New SqlCommand With {
                         .Connection = conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(DBItemsEnum.DeleteAssetPreCheckIn),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21978),
                         .CommandText = procResult.ProcName
                     }
                     cmd.Parameters.AddRange(params.ToArray)
@@ -297,7 +297,7 @@ Namespace Silos.AssetPreCheckIn
 
                     'Should we cache this object?
                     If Not APSV.IsWeb Then
-                        APSV.DataLayer.DBWebCacheExpiry.Save(DBItemsEnum.DeleteAssetPreCheckIn)
+                        APSV.DataLayer.DBWebCacheExpiry.Save(21978)
                     End If
 
                     procResult.Finalise(errorLogID, startTicks)

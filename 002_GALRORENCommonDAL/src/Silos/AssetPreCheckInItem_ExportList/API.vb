@@ -111,9 +111,9 @@ Then
 				If thisCacheItem.MasterData Is Nothing Then
 
 					thisCacheItem.CacheItemID = Date.Now.Ticks
-					thisCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Framework.Enums.Cache.AssetPreCheckInItem_ExportList)
-					thisCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Framework.Enums.Cache.AssetPreCheckInItem_ExportList)
-					thisCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Framework.Enums.Cache.AssetPreCheckInItem_ExportList)
+					thisCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22514)
+					thisCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22514)
+					thisCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22514)
 					Dim thisConn As New Framework.Connection
 					Dim thisCmd As SqlCommand
 					Dim thisDA As New SqlDataAdapter

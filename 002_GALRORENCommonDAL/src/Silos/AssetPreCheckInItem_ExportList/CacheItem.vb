@@ -29,19 +29,19 @@ Inherits Framework.CacheItem
       Get
          Return New List(Of SqlParameter) From
          {
-            DAL.Helpers.ParameterHelper.CreateParameter("AddedFromDate", Data.SqlDbType.Date, Data.ParameterDirection.Input, Me.AddedFromDate),
-            DAL.Helpers.ParameterHelper.CreateParameter("AddedToDate", Data.SqlDbType.Date, Data.ParameterDirection.Input, Me.AddedToDate),
-            DAL.Helpers.ParameterHelper.CreateParameter("CheckedInFromDate", Data.SqlDbType.Date, Data.ParameterDirection.Input, Me.CheckedInFromDate),
-            DAL.Helpers.ParameterHelper.CreateParameter("CheckedInToDate", Data.SqlDbType.Date, Data.ParameterDirection.Input, Me.CheckedInToDate),
-            DAL.Helpers.ParameterHelper.CreateParameter("AddedByUID", Data.SqlDbType.Int, Data.ParameterDirection.Input, Me.AddedByUID),
-            DAL.Helpers.ParameterHelper.CreateParameter("AssetModelID", Data.SqlDbType.Int, Data.ParameterDirection.Input, Me.AssetModelID),
-            DAL.Helpers.ParameterHelper.CreateParameter("AssetSerialNo", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, Me.AssetSerialNo),
-            DAL.Helpers.ParameterHelper.CreateParameter("AssetTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, Me.AssetTypeID),
-            DAL.Helpers.ParameterHelper.CreateParameter("CheckedInByUID", Data.SqlDbType.Int, Data.ParameterDirection.Input, Me.CheckedInByUID),
-            DAL.Helpers.ParameterHelper.CreateParameter("ConsignmentClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, Me.ConsignmentClientID),
-            DAL.Helpers.ParameterHelper.CreateParameter("ReturnReasonID", Data.SqlDbType.Int, Data.ParameterDirection.Input, Me.ReturnReasonID),
-            DAL.Helpers.ParameterHelper.CreateParameter("TrackingCode", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, Me.TrackingCode),
-            DAL.Helpers.ParameterHelper.CreateParameter("FilterAssetPreCheckInStatusID", Data.SqlDbType.Int, Data.ParameterDirection.Input, Me.FilterAssetPreCheckInStatusID)
+            DAL.Helpers.ParameterHelper.CreateParameter("AddedFromDate", SqlDbType.Date, ParameterDirection.Input, Me.AddedFromDate),
+            DAL.Helpers.ParameterHelper.CreateParameter("AddedToDate", SqlDbType.Date, ParameterDirection.Input, Me.AddedToDate),
+            DAL.Helpers.ParameterHelper.CreateParameter("CheckedInFromDate", SqlDbType.Date, ParameterDirection.Input, Me.CheckedInFromDate),
+            DAL.Helpers.ParameterHelper.CreateParameter("CheckedInToDate", SqlDbType.Date, ParameterDirection.Input, Me.CheckedInToDate),
+            DAL.Helpers.ParameterHelper.CreateParameter("AddedByUID", SqlDbType.Int, ParameterDirection.Input, Me.AddedByUID),
+            DAL.Helpers.ParameterHelper.CreateParameter("AssetModelID", SqlDbType.Int, ParameterDirection.Input, Me.AssetModelID),
+            DAL.Helpers.ParameterHelper.CreateParameter("AssetSerialNo", SqlDbType.VarChar, ParameterDirection.Input, Me.AssetSerialNo),
+            DAL.Helpers.ParameterHelper.CreateParameter("AssetTypeID", SqlDbType.Int, ParameterDirection.Input, Me.AssetTypeID),
+            DAL.Helpers.ParameterHelper.CreateParameter("CheckedInByUID", SqlDbType.Int, ParameterDirection.Input, Me.CheckedInByUID),
+            DAL.Helpers.ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, Me.ConsignmentClientID),
+            DAL.Helpers.ParameterHelper.CreateParameter("ReturnReasonID", SqlDbType.Int, ParameterDirection.Input, Me.ReturnReasonID),
+            DAL.Helpers.ParameterHelper.CreateParameter("TrackingCode", SqlDbType.VarChar, ParameterDirection.Input, Me.TrackingCode),
+            DAL.Helpers.ParameterHelper.CreateParameter("FilterAssetPreCheckInStatusID", SqlDbType.Int, ParameterDirection.Input, Me.FilterAssetPreCheckInStatusID)
          }
       End Get
    End Property

@@ -71,9 +71,9 @@ Namespace Silos.AssetPreCheckIn_List
                 ' MasterData is set.
                 If p.MasterData Is Nothing Then
                     p.CacheItemID = DateTime.Now.Ticks
-                    p.QueryTimeout = APSV.DataLayer.GetQueryTimeout(DBItemsEnum.AssetPreCheckIn_List)
-                    p.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(DBItemsEnum.AssetPreCheckIn_List)
-                    p.MaxRows = APSV.DataLayer.GetMaxRows(DBItemsEnum.AssetPreCheckIn_List)
+                    p.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21985)
+                    p.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21985)
+                    p.MaxRows = APSV.DataLayer.GetMaxRows(21985)
 
                     Dim conn As New Connection
                     Dim cmd As SqlCommand

@@ -137,7 +137,7 @@ Namespace Silos.AssetServiceItem_CodeAndFailureList
 
                     Try
                         'show the "doing work" cursor
-                        If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass()
+                        If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass.Invoke()
 
                         'sanity check 
                         If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -206,7 +206,7 @@ Namespace Silos.AssetServiceItem_CodeAndFailureList
 
             Finally
                 'hide the "doing work" cursor
-                If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass()
+                If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass.Invoke()
             End Try
 
         End Function

@@ -58,7 +58,7 @@ Public Class API
                 Cmd.CommandType = CommandType.StoredProcedure
                 ' Nothing uses the configured timeout; an override of 0 means no time limit for
                 ' SqlCommand.
-                Cmd.CommandTimeout = If(OverrideQueryTimeout IsNot Nothing, OverrideQueryTimeout, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(ENUM_QUERY_TIMEOUT.AssetStorage_Overnight))
+                Cmd.CommandTimeout = If(OverrideQueryTimeout IsNot Nothing, OverrideQueryTimeout, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20651))
                 Cmd.CommandText = ProcResult.ProcName
                 Cmd.Parameters.AddRange(Parameters.ToArray)
 
@@ -68,7 +68,7 @@ Public Class API
                 AddHandler Cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 Cmd.ExecuteNonQuery()
                 ' Reached only when the procedure completed, and skipped when IsWeb is set.
-                If GALROREN.Common.Helpers.APSV.IsWeb = False Then GALROREN.Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(ENUM_QUERY_TIMEOUT.AssetStorage_Overnight)
+                If GALROREN.Common.Helpers.APSV.IsWeb = False Then GALROREN.Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20651)
 
 
                 ProcResult.Finalise(reports, CurrentTicks, Nothing, Nothing, Nothing, False)

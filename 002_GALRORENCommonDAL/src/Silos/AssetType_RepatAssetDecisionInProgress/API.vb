@@ -139,7 +139,7 @@ Public Class API
                     result.Finalise(compositeUserName, sqlConnectTicks, sqlException:=sqlex)
 
                 Catch ex As Exception
-                    result.Finalise(compositeUserName, sqlConnectTicks, commandException:=ex)
+                    result.Finalise(compositeUserName, sqlConnectTicks, exception:=ex)
 
                 Finally
                     conn?.CloseConn()

@@ -160,7 +160,7 @@ Public Class API
                     result.Finalise(cui, sqlConnectTicks, sqlException:=sqlex)
 
                 Catch ex As Exception
-                    result.Finalise(cui, sqlConnectTicks, commandException:=ex)
+                    result.Finalise(cui, sqlConnectTicks, exception:=ex)
 
                 Finally
                     conn?.CloseConn()

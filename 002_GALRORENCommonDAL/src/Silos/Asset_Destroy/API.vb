@@ -48,7 +48,7 @@ Public Class API
         Dim dBParamList As New List(Of SqlClient.SqlParameter)
         Dim tranID As String = Nothing
         '- track time for last activity
-        Helpers.APSV.LastActivityDateTime = DateTime.Now
+        Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
         ' This outer Try exists so the hourglass is hidden on every exit, even when parameter
         ' building throws first.
@@ -66,7 +66,7 @@ Public Class API
                                                  .Parameters = dBParamList,
                                                  .ProcType = Enums.ProcType.PROCESS}
             '- we now want to show an hourglass
-            Helpers.APSV.ShowDALHourGlass?.Invoke()
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
             '- create a new db connection object
             Dim dBConn As New Connection
@@ -89,7 +89,7 @@ Public Class API
                 '- set the command type for the sql which is the process name
                 dBCmd.CommandType = CommandType.StoredProcedure
                 '- adjust the query timeout
-                dBCmd.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(19359)
+                dBCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19359)
                 '- set the name of the sp
                 dBCmd.CommandText = procData.ProcName
                 '- add the parameter to the command
@@ -105,9 +105,9 @@ Public Class API
 
                 ' This step is reached only after ExecuteNonQuery returns, so a failed run records
                 ' no web cache expiry. It uses the same 19359 as the timeout lookup.
-                If Helpers.APSV.IsWeb = False Then
+                If Common.Helpers.APSV.IsWeb = False Then
                     '- indicate a cache expiry on sidebarcount if we are not running in a GALRORENWeb environment
-                    Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(19359)
+                    Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(19359)
                 End If
 
                 '- indicate a successfull execution
@@ -141,7 +141,7 @@ Public Class API
             Return procData
         Finally
             '- always hide the hourglass
-            Helpers.APSV.HideDALHourGlass?.Invoke()
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke()
         End Try
 
     End Function

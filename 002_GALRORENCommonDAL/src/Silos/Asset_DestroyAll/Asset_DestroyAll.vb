@@ -48,7 +48,7 @@ Public Class API
         Dim dBParamList As New List(Of SqlClient.SqlParameter)
         Dim tranID As String = Nothing
         '- track time for last activity
-        Helpers.APSV.LastActivityDateTime = DateTime.Now
+        Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
         ' This outer Try exists so the hourglass is hidden on every exit, even when parameter
         ' building throws before the hourglass is shown.
@@ -62,7 +62,7 @@ Public Class API
                                                  .Parameters = dBParamList,
                                                  .ProcType = Enums.ProcType.PROCESS}
             '- we now want to show an hourglass
-            Helpers.APSV.ShowDALHourGlass?.Invoke()
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
             '- create a new db connection object
             Dim dBConn As New Connection
@@ -85,7 +85,7 @@ Public Class API
                 '- set the command type for the sql which is the process name
                 dBCmd.CommandType = CommandType.StoredProcedure
                 '- adjust the query timeout
-                dBCmd.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(19360)
+                dBCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19360)
                 '- set the name of the sp
                 dBCmd.CommandText = procData.ProcName
                 '- add the parameter to the command
@@ -130,7 +130,7 @@ Public Class API
             Return procData
         Finally
             '- always hide the hourglass
-            Helpers.APSV.HideDALHourGlass?.Invoke()
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke()
         End Try
 
     End Function

@@ -89,7 +89,7 @@ Namespace Silos.Asset_List
             Dim errMessage As String = Nothing
 
             ' Updated on every call, cache hits included.
-            Helpers.APSV.LastActivityDateTime = Date.Now
+            Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
             Try
 
@@ -112,34 +112,34 @@ Namespace Silos.Asset_List
                     ' always need an exact match, because ApplyLinq does not receive them.
                     If cacheItemFromCache.IsMaxRows Then
 
-                        If Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetModelID, AssetModelID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetSerialNo, AssetSerialNo) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetTypeID, AssetTypeID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.LocationID, LocationID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ManufactureYear, ManufactureYear) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.DeliveryFromDate, DeliveryFromDate) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.DeliveryToDate, DeliveryToDate) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterAssetStatusID, FilterAssetStatusID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ManufacturerID, ManufacturerID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.BadgeClientID, BadgeClientID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.LabelClientID, LabelClientID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.IsInStorage, IsInStorage) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.IsNotInStorage, IsNotInStorage) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.SalesOrderID, SalesOrderID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ConsignmentClientID, ConsignmentClientID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ServiceContractID, ServiceContractID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterServiceTypeID, FilterServiceTypeID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.HasNoManufactureYear, HasNoManufactureYear) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.CriticalFailureCategoryID, CriticalFailureCategoryID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockHandlingUnitStockLocationName, InStockHandlingUnitStockLocationName) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationStockLocationID, InStockStockLocationStockLocationID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterAssetMatchTypeID, FilterAssetMatchTypeID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationName, InStockStockLocationName) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationNo, InStockStockLocationNo) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.CompositeOwnerClientID, CompositeOwnerClientID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ReturnReasonID, ReturnReasonID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ModelGroupID, ModelGroupID) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.WorkflowTypeID, WorkflowTypeID) _
+                        If Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetModelID, AssetModelID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetSerialNo, AssetSerialNo) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetTypeID, AssetTypeID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.LocationID, LocationID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ManufactureYear, ManufactureYear) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.DeliveryFromDate, DeliveryFromDate) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.DeliveryToDate, DeliveryToDate) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterAssetStatusID, FilterAssetStatusID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ManufacturerID, ManufacturerID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.BadgeClientID, BadgeClientID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.LabelClientID, LabelClientID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.IsInStorage, IsInStorage) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.IsNotInStorage, IsNotInStorage) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.SalesOrderID, SalesOrderID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ConsignmentClientID, ConsignmentClientID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ServiceContractID, ServiceContractID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterServiceTypeID, FilterServiceTypeID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.HasNoManufactureYear, HasNoManufactureYear) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.CriticalFailureCategoryID, CriticalFailureCategoryID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockHandlingUnitStockLocationName, InStockHandlingUnitStockLocationName) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationStockLocationID, InStockStockLocationStockLocationID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterAssetMatchTypeID, FilterAssetMatchTypeID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationName, InStockStockLocationName) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationNo, InStockStockLocationNo) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.CompositeOwnerClientID, CompositeOwnerClientID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ReturnReasonID, ReturnReasonID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ModelGroupID, ModelGroupID) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.WorkflowTypeID, WorkflowTypeID) _
             Then
                             'cache is still valid
 
@@ -154,34 +154,34 @@ Namespace Silos.Asset_List
                             'continue
 
                         End If
-                    ElseIf (cacheItemFromCache.AssetModelID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetModelID, AssetModelID)) _
-            AndAlso (cacheItemFromCache.AssetSerialNo Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetSerialNo, AssetSerialNo)) _
-            AndAlso (cacheItemFromCache.AssetTypeID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetTypeID, AssetTypeID)) _
-            AndAlso (cacheItemFromCache.LocationID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.LocationID, LocationID)) _
-            AndAlso (cacheItemFromCache.ManufactureYear Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ManufactureYear, ManufactureYear)) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.DeliveryFromDate, DeliveryFromDate) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.DeliveryToDate, DeliveryToDate) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterAssetStatusID, FilterAssetStatusID) _
-            AndAlso (cacheItemFromCache.ManufacturerID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ManufacturerID, ManufacturerID)) _
-            AndAlso (cacheItemFromCache.BadgeClientID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.BadgeClientID, BadgeClientID)) _
-            AndAlso (cacheItemFromCache.LabelClientID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.LabelClientID, LabelClientID)) _
+                    ElseIf (cacheItemFromCache.AssetModelID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetModelID, AssetModelID)) _
+            AndAlso (cacheItemFromCache.AssetSerialNo Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetSerialNo, AssetSerialNo)) _
+            AndAlso (cacheItemFromCache.AssetTypeID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.AssetTypeID, AssetTypeID)) _
+            AndAlso (cacheItemFromCache.LocationID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.LocationID, LocationID)) _
+            AndAlso (cacheItemFromCache.ManufactureYear Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ManufactureYear, ManufactureYear)) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.DeliveryFromDate, DeliveryFromDate) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.DeliveryToDate, DeliveryToDate) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterAssetStatusID, FilterAssetStatusID) _
+            AndAlso (cacheItemFromCache.ManufacturerID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ManufacturerID, ManufacturerID)) _
+            AndAlso (cacheItemFromCache.BadgeClientID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.BadgeClientID, BadgeClientID)) _
+            AndAlso (cacheItemFromCache.LabelClientID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.LabelClientID, LabelClientID)) _
             AndAlso (cacheItemFromCache.IsInStorage = False OrElse cacheItemFromCache.IsInStorage = IsInStorage) _
             AndAlso (cacheItemFromCache.IsNotInStorage = False OrElse cacheItemFromCache.IsNotInStorage = IsNotInStorage) _
-            AndAlso (cacheItemFromCache.SalesOrderID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.SalesOrderID, SalesOrderID)) _
-            AndAlso (cacheItemFromCache.ConsignmentClientID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ConsignmentClientID, ConsignmentClientID)) _
-            AndAlso (cacheItemFromCache.ServiceContractID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ServiceContractID, ServiceContractID)) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterServiceTypeID, FilterServiceTypeID) _
+            AndAlso (cacheItemFromCache.SalesOrderID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.SalesOrderID, SalesOrderID)) _
+            AndAlso (cacheItemFromCache.ConsignmentClientID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ConsignmentClientID, ConsignmentClientID)) _
+            AndAlso (cacheItemFromCache.ServiceContractID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ServiceContractID, ServiceContractID)) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterServiceTypeID, FilterServiceTypeID) _
             AndAlso (cacheItemFromCache.HasNoManufactureYear = False OrElse cacheItemFromCache.HasNoManufactureYear = HasNoManufactureYear) _
-            AndAlso (cacheItemFromCache.CriticalFailureCategoryID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.CriticalFailureCategoryID, CriticalFailureCategoryID)) _
-            AndAlso (cacheItemFromCache.InStockHandlingUnitStockLocationName Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockHandlingUnitStockLocationName, InStockHandlingUnitStockLocationName)) _
-            AndAlso (cacheItemFromCache.InStockStockLocationStockLocationID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationStockLocationID, InStockStockLocationStockLocationID)) _
-            AndAlso Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterAssetMatchTypeID, FilterAssetMatchTypeID) _
-            AndAlso (cacheItemFromCache.InStockStockLocationName Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationName, InStockStockLocationName)) _
-            AndAlso (cacheItemFromCache.InStockStockLocationNo Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationNo, InStockStockLocationNo)) _
-            AndAlso (cacheItemFromCache.CompositeOwnerClientID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.CompositeOwnerClientID, CompositeOwnerClientID)) _
-            AndAlso (cacheItemFromCache.ReturnReasonID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ReturnReasonID, ReturnReasonID)) _
-            AndAlso (cacheItemFromCache.ModelGroupID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ModelGroupID, ModelGroupID)) _
-            AndAlso (cacheItemFromCache.WorkflowTypeID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.WorkflowTypeID, WorkflowTypeID)) _
+            AndAlso (cacheItemFromCache.CriticalFailureCategoryID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.CriticalFailureCategoryID, CriticalFailureCategoryID)) _
+            AndAlso (cacheItemFromCache.InStockHandlingUnitStockLocationName Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockHandlingUnitStockLocationName, InStockHandlingUnitStockLocationName)) _
+            AndAlso (cacheItemFromCache.InStockStockLocationStockLocationID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationStockLocationID, InStockStockLocationStockLocationID)) _
+            AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.FilterAssetMatchTypeID, FilterAssetMatchTypeID) _
+            AndAlso (cacheItemFromCache.InStockStockLocationName Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationName, InStockStockLocationName)) _
+            AndAlso (cacheItemFromCache.InStockStockLocationNo Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.InStockStockLocationNo, InStockStockLocationNo)) _
+            AndAlso (cacheItemFromCache.CompositeOwnerClientID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.CompositeOwnerClientID, CompositeOwnerClientID)) _
+            AndAlso (cacheItemFromCache.ReturnReasonID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ReturnReasonID, ReturnReasonID)) _
+            AndAlso (cacheItemFromCache.ModelGroupID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.ModelGroupID, ModelGroupID)) _
+            AndAlso (cacheItemFromCache.WorkflowTypeID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cacheItemFromCache.WorkflowTypeID, WorkflowTypeID)) _
             Then
 
                         'cache is still valid
@@ -209,9 +209,9 @@ SkipQueryAndApplyLinq1:
 
                     defaultCacheItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row cap all come from the same settings key.
-                    defaultCacheItem.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(16161)
-                    defaultCacheItem.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(16161)
-                    defaultCacheItem.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(16161)
+                    defaultCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16161)
+                    defaultCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16161)
+                    defaultCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16161)
 
                     Dim newConnection As New Framework.Connection
 
@@ -226,7 +226,7 @@ SkipQueryAndApplyLinq1:
 
                     Try
 
-                        Helpers.APSV.ShowDALHourGlass?.Invoke()
+                        Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
                         ' OpenConn reports failure through its return value. Throwing sends that
                         ' failure through the general catch, so Finalise records it.
@@ -301,7 +301,7 @@ SkipQueryAndApplyLinq1:
                 ' Raised for both fresh and cached truncated results, so the caller always hears
                 ' about the cap.
                 If defaultCacheItem.IsMaxRows Then
-                    Helpers.APSV.HandleDALIsMaxRows?.Invoke(defaultCacheItem)
+                    Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(defaultCacheItem)
                 End If
 
                 ' Narrows the full master result to this request. The caller gets what ApplyLinq
@@ -312,7 +312,7 @@ SkipQueryAndApplyLinq1:
 
                 ' Runs on every call, including cache hits where Show was never invoked, so the
                 ' handler must accept Hide without a prior Show.
-                Helpers.APSV.HideDALHourGlass?.Invoke()
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 
             End Try
 

@@ -56,37 +56,37 @@ Namespace Silos.Asset_List
         ''' command's parameter collection at a time, so handing out fresh ones lets each caller
         ''' attach them. The Boolean filters are always sent as True or False, never as null.
         ''' </summary>
-        Public Overrides ReadOnly Property SQLParameters As List(Of SqlParameter)
+        Public ReadOnly Property SQLParameters As List(Of SqlParameter)
             Get
                 Return {
-                    ParameterHelper.CreateParameter("AssetModelID", Data.SqlDbType.Int, Data.ParameterDirection.Input, AssetModelID),
-                    ParameterHelper.CreateParameter("AssetSerialNo", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, AssetSerialNo),
-                    ParameterHelper.CreateParameter("AssetTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, AssetTypeID),
-                    ParameterHelper.CreateParameter("LocationID", Data.SqlDbType.Int, Data.ParameterDirection.Input, LocationID),
-                    ParameterHelper.CreateParameter("ManufactureYear", Data.SqlDbType.Int, Data.ParameterDirection.Input, ManufactureYear),
-                    ParameterHelper.CreateParameter("DeliveryFromDate", Data.SqlDbType.Date, Data.ParameterDirection.Input, DeliveryFromDate),
-                    ParameterHelper.CreateParameter("DeliveryToDate", Data.SqlDbType.Date, Data.ParameterDirection.Input, DeliveryToDate),
-                    ParameterHelper.CreateParameter("FilterAssetStatusID", Data.SqlDbType.Int, Data.ParameterDirection.Input, FilterAssetStatusID),
-                    ParameterHelper.CreateParameter("ManufacturerID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ManufacturerID),
-                    ParameterHelper.CreateParameter("BadgeClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, BadgeClientID),
-                    ParameterHelper.CreateParameter("LabelClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, LabelClientID),
-                    ParameterHelper.CreateParameter("IsInStorage", Data.SqlDbType.Bit, Data.ParameterDirection.Input, IsInStorage),
-                    ParameterHelper.CreateParameter("IsNotInStorage", Data.SqlDbType.Bit, Data.ParameterDirection.Input, IsNotInStorage),
-                    ParameterHelper.CreateParameter("SalesOrderID", Data.SqlDbType.Int, Data.ParameterDirection.Input, SalesOrderID),
-                    ParameterHelper.CreateParameter("ConsignmentClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ConsignmentClientID),
-                    ParameterHelper.CreateParameter("ServiceContractID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ServiceContractID),
-                    ParameterHelper.CreateParameter("FilterServiceTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, FilterServiceTypeID),
-                    ParameterHelper.CreateParameter("HasNoManufactureYear", Data.SqlDbType.Bit, Data.ParameterDirection.Input, HasNoManufactureYear),
-                    ParameterHelper.CreateParameter("CriticalFailureCategoryID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CriticalFailureCategoryID),
-                    ParameterHelper.CreateParameter("InStockHandlingUnitStockLocationName", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, InStockHandlingUnitStockLocationName),
-                    ParameterHelper.CreateParameter("InStockStockLocationStockLocationID", Data.SqlDbType.Int, Data.ParameterDirection.Input, InStockStockLocationStockLocationID),
-                    ParameterHelper.CreateParameter("FilterAssetMatchTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, FilterAssetMatchTypeID),
-                    ParameterHelper.CreateParameter("InStockStockLocationName", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, InStockStockLocationName),
-                    ParameterHelper.CreateParameter("InStockStockLocationNo", Data.SqlDbType.Int, Data.ParameterDirection.Input, InStockStockLocationNo),
-                    ParameterHelper.CreateParameter("CompositeOwnerClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CompositeOwnerClientID),
-                    ParameterHelper.CreateParameter("ReturnReasonID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ReturnReasonID),
-                    ParameterHelper.CreateParameter("ModelGroupID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ModelGroupID),
-                    ParameterHelper.CreateParameter("WorkflowTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, WorkflowTypeID)
+                    ParameterHelper.CreateParameter("AssetModelID", SqlDbType.Int, ParameterDirection.Input, AssetModelID),
+                    ParameterHelper.CreateParameter("AssetSerialNo", SqlDbType.VarChar, ParameterDirection.Input, AssetSerialNo),
+                    ParameterHelper.CreateParameter("AssetTypeID", SqlDbType.Int, ParameterDirection.Input, AssetTypeID),
+                    ParameterHelper.CreateParameter("LocationID", SqlDbType.Int, ParameterDirection.Input, LocationID),
+                    ParameterHelper.CreateParameter("ManufactureYear", SqlDbType.Int, ParameterDirection.Input, ManufactureYear),
+                    ParameterHelper.CreateParameter("DeliveryFromDate", SqlDbType.Date, ParameterDirection.Input, DeliveryFromDate),
+                    ParameterHelper.CreateParameter("DeliveryToDate", SqlDbType.Date, ParameterDirection.Input, DeliveryToDate),
+                    ParameterHelper.CreateParameter("FilterAssetStatusID", SqlDbType.Int, ParameterDirection.Input, FilterAssetStatusID),
+                    ParameterHelper.CreateParameter("ManufacturerID", SqlDbType.Int, ParameterDirection.Input, ManufacturerID),
+                    ParameterHelper.CreateParameter("BadgeClientID", SqlDbType.Int, ParameterDirection.Input, BadgeClientID),
+                    ParameterHelper.CreateParameter("LabelClientID", SqlDbType.Int, ParameterDirection.Input, LabelClientID),
+                    ParameterHelper.CreateParameter("IsInStorage", SqlDbType.Bit, ParameterDirection.Input, IsInStorage),
+                    ParameterHelper.CreateParameter("IsNotInStorage", SqlDbType.Bit, ParameterDirection.Input, IsNotInStorage),
+                    ParameterHelper.CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, SalesOrderID),
+                    ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, ConsignmentClientID),
+                    ParameterHelper.CreateParameter("ServiceContractID", SqlDbType.Int, ParameterDirection.Input, ServiceContractID),
+                    ParameterHelper.CreateParameter("FilterServiceTypeID", SqlDbType.Int, ParameterDirection.Input, FilterServiceTypeID),
+                    ParameterHelper.CreateParameter("HasNoManufactureYear", SqlDbType.Bit, ParameterDirection.Input, HasNoManufactureYear),
+                    ParameterHelper.CreateParameter("CriticalFailureCategoryID", SqlDbType.Int, ParameterDirection.Input, CriticalFailureCategoryID),
+                    ParameterHelper.CreateParameter("InStockHandlingUnitStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, InStockHandlingUnitStockLocationName),
+                    ParameterHelper.CreateParameter("InStockStockLocationStockLocationID", SqlDbType.Int, ParameterDirection.Input, InStockStockLocationStockLocationID),
+                    ParameterHelper.CreateParameter("FilterAssetMatchTypeID", SqlDbType.Int, ParameterDirection.Input, FilterAssetMatchTypeID),
+                    ParameterHelper.CreateParameter("InStockStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, InStockStockLocationName),
+                    ParameterHelper.CreateParameter("InStockStockLocationNo", SqlDbType.Int, ParameterDirection.Input, InStockStockLocationNo),
+                    ParameterHelper.CreateParameter("CompositeOwnerClientID", SqlDbType.Int, ParameterDirection.Input, CompositeOwnerClientID),
+                    ParameterHelper.CreateParameter("ReturnReasonID", SqlDbType.Int, ParameterDirection.Input, ReturnReasonID),
+                    ParameterHelper.CreateParameter("ModelGroupID", SqlDbType.Int, ParameterDirection.Input, ModelGroupID),
+                    ParameterHelper.CreateParameter("WorkflowTypeID", SqlDbType.Int, ParameterDirection.Input, WorkflowTypeID)
                 }.ToList()
             End Get
         End Property
@@ -94,7 +94,7 @@ Namespace Silos.Asset_List
         ''' This returns a separate list holding the same SqlParameter objects as one SQLParameters
         ''' read. Adding to it does not change SQLParameters.
         ''' </summary>
-        Public Overrides ReadOnly Property LinqParameters As List(Of SqlParameter)
+        Public ReadOnly Property LinqParameters As List(Of SqlParameter)
             Get
                 Dim params As New List(Of SqlParameter)
                 params.AddRange(SQLParameters)

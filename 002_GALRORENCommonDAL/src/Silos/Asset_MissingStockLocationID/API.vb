@@ -164,11 +164,11 @@ Namespace Silos.Asset_MissingStockLocationID
                     'and store a new cache item in the list to return...
 
                     newCacheItem.CacheItemID = Date.Now.Ticks
-                    newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(DataSilo.Asset_MissingStockLocationID)
+                    newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16436)
 
-                    newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(DataSilo.Asset_MissingStockLocationID)
+                    newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16436)
 
-                    newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(DataSilo.Asset_MissingStockLocationID)
+                    newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16436)
                     Dim connection As New Framework.Connection
 
                     Dim Command As SqlClient.SqlCommand

@@ -31,20 +31,20 @@ Public Class CacheItem
             ' item. There is one entry per filter property, including the three that ApplyLinq
             ' cannot change.
             Dim lParmeters As New List(Of SqlParameter) From {
-               ParameterHelper.CreateParameter("AssetModelID", Data.SqlDbType.Int, Data.ParameterDirection.Input, AssetModelID),
-                 ParameterHelper.CreateParameter("AssetSerialNo", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, AssetSerialNo),
-                 ParameterHelper.CreateParameter("AssetTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, AssetTypeID),
-                 ParameterHelper.CreateParameter("ConsignmentClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ConsignmentClientID),
-                 ParameterHelper.CreateParameter("OwnerClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, OwnerClientID),
-                 ParameterHelper.CreateParameter("LastProcessedByUID", Data.SqlDbType.Int, Data.ParameterDirection.Input, LastProcessedByUID),
-                 ParameterHelper.CreateParameter("LastProcessedDateFrom", Data.SqlDbType.Date, Data.ParameterDirection.Input, LastProcessedDateFrom),
-                 ParameterHelper.CreateParameter("LastProcessedDateTo", Data.SqlDbType.Date, Data.ParameterDirection.Input, LastProcessedDateTo),
-                 ParameterHelper.CreateParameter("LocationID", Data.SqlDbType.Int, Data.ParameterDirection.Input, LocationID),
-                 ParameterHelper.CreateParameter("ModelGroupID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ModelGroupID),
-                 ParameterHelper.CreateParameter("ServiceContractID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ServiceContractID),
-                   ParameterHelper.CreateParameter("FilterAssetStatusID", Data.SqlDbType.Int, Data.ParameterDirection.Input, FilterAssetStatusID),
-                 ParameterHelper.CreateParameter("ReturnReasonID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ReturnReasonID),
-                 ParameterHelper.CreateParameter("WorkflowTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, WorkflowTypeID)
+               ParameterHelper.CreateParameter("AssetModelID", SqlDbType.Int, ParameterDirection.Input, AssetModelID),
+                 ParameterHelper.CreateParameter("AssetSerialNo", SqlDbType.VarChar, ParameterDirection.Input, AssetSerialNo),
+                 ParameterHelper.CreateParameter("AssetTypeID", SqlDbType.Int, ParameterDirection.Input, AssetTypeID),
+                 ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, ConsignmentClientID),
+                 ParameterHelper.CreateParameter("OwnerClientID", SqlDbType.Int, ParameterDirection.Input, OwnerClientID),
+                 ParameterHelper.CreateParameter("LastProcessedByUID", SqlDbType.Int, ParameterDirection.Input, LastProcessedByUID),
+                 ParameterHelper.CreateParameter("LastProcessedDateFrom", SqlDbType.Date, ParameterDirection.Input, LastProcessedDateFrom),
+                 ParameterHelper.CreateParameter("LastProcessedDateTo", SqlDbType.Date, ParameterDirection.Input, LastProcessedDateTo),
+                 ParameterHelper.CreateParameter("LocationID", SqlDbType.Int, ParameterDirection.Input, LocationID),
+                 ParameterHelper.CreateParameter("ModelGroupID", SqlDbType.Int, ParameterDirection.Input, ModelGroupID),
+                 ParameterHelper.CreateParameter("ServiceContractID", SqlDbType.Int, ParameterDirection.Input, ServiceContractID),
+                   ParameterHelper.CreateParameter("FilterAssetStatusID", SqlDbType.Int, ParameterDirection.Input, FilterAssetStatusID),
+                 ParameterHelper.CreateParameter("ReturnReasonID", SqlDbType.Int, ParameterDirection.Input, ReturnReasonID),
+                 ParameterHelper.CreateParameter("WorkflowTypeID", SqlDbType.Int, ParameterDirection.Input, WorkflowTypeID)
            }
 
             Return lParmeters

@@ -148,9 +148,9 @@ Public Class API
 #Region "InitialiseRequest"
         'set the cache props
         cache.CacheItemID = DateTime.Now.Ticks 'this is unique id for the cache
-        cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Framework.SiloNames.Asset_StockTakeSearch)
-        cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Framework.SiloNames.Asset_StockTakeSearch)
-        cache.MaxRows = APSV.DataLayer.GetMaxRows(Framework.SiloNames.Asset_StockTakeSearch)
+        cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20793)
+        cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20793)
+        cache.MaxRows = APSV.DataLayer.GetMaxRows(20793)
 
       Dim conn As New Framework.Connection
       Dim sqlCmd As SqlClient.SqlCommand

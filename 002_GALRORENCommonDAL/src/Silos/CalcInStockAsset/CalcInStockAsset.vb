@@ -79,7 +79,7 @@ Public Class API
                 Try
 
                     If GALROREN.Common.Helpers.APSV.ShowDALHourGlass IsNot Nothing Then
-                        GALROREN.Common.Helpers.APSV.ShowDALHourGlass()
+                        GALROREN.Common.Helpers.APSV.ShowDALHourGlass.Invoke()
                     End If
 
                     If d.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
@@ -143,7 +143,7 @@ Public Class API
             If result.IsMaxRows Then
 
                 If GALROREN.Common.Helpers.APSV.HandleDALIsMaxRows IsNot Nothing Then
-                    GALROREN.Common.Helpers.APSV.HandleDALIsMaxRows(result)
+                    GALROREN.Common.Helpers.APSV.HandleDALIsMaxRows.Invoke(result)
                 End If
             End If
 
@@ -153,7 +153,7 @@ Public Class API
 
             ' Runs on every exit, including cache hits where the hourglass was never shown.
             If GALROREN.Common.Helpers.APSV.HideDALHourGlass IsNot Nothing Then
-                GALROREN.Common.Helpers.APSV.HideDALHourGlass()
+                GALROREN.Common.Helpers.APSV.HideDALHourGlass.Invoke()
             End If
         End Try
 

@@ -48,7 +48,7 @@ Public Class API
                                                    .ProcType = Enums.ProcType.PROCESS}
 
             If GALROREN.Common.Helpers.APSV.ShowDALHourGlass IsNot Nothing Then
-                GALROREN.Common.Helpers.APSV.ShowDALHourGlass()
+                GALROREN.Common.Helpers.APSV.ShowDALHourGlass.Invoke()
             End If
 
             Dim d As New Connection
@@ -113,7 +113,7 @@ Public Class API
         Finally
 
             If GALROREN.Common.Helpers.APSV.HideDALHourGlass IsNot Nothing Then
-                GALROREN.Common.Helpers.APSV.HideDALHourGlass()
+                GALROREN.Common.Helpers.APSV.HideDALHourGlass.Invoke()
             End If
         End Try
 

@@ -90,9 +90,9 @@ Public Class API
                 Result.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row cap are read from config only when fetching, so a reused
                 ' item keeps the values from when it was loaded.
-                Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.Config.AppConfig.ct_Client)
-                Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.Config.AppConfig.ct_Client)
-                Result.MaxRows = APSV.DataLayer.GetMaxRows(Enums.Config.AppConfig.ct_Client)
+                Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16147)
+                Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16147)
+                Result.MaxRows = APSV.DataLayer.GetMaxRows(16147)
 
                 Dim oConn As New DAL.Framework.Connection
                 Dim oCmd As SqlClient.SqlCommand
@@ -146,10 +146,10 @@ Public Class API
                     Result.Finalise(ErrorMsg, dtCmdStart)
 
                 Catch sqlex As SqlClient.SqlException
-                    Result.Finalise(ErrorMsg, dtCmdStart, sqlEx:=sqlex)
+                    Result.Finalise(ErrorMsg, dtCmdStart, sqlException:=sqlex)
                 Catch ex As Exception
                     'Note that was an error getting the data
-                    Result.Finalise(ErrorMsg, dtCmdStart, ex:=ex)
+                    Result.Finalise(ErrorMsg, dtCmdStart, exception:=ex)
                 Finally
                     If oConn IsNot Nothing Then
                         oConn.CloseConn()
@@ -252,7 +252,7 @@ Public Class API
                 oCmd = New SqlClient.SqlCommand With {
                         .Connection = oConn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.Config.AppConfig.ct_ClientSave),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16159),
                         .CommandText = Result.ProcName
                     }
                 oCmd.Parameters.AddRange(oParams.ToArray)
@@ -273,16 +273,16 @@ Public Class API
                 ' expiry.
                 If Not APSV.IsWeb Then
                     ' A regular client will maintain its own cache expiry
-                    APSV.DataLayer.DBWebCacheExpiry.Save(Enums.Config.AppConfig.ct_ClientSave)
+                    APSV.DataLayer.DBWebCacheExpiry.Save(16159)
                 End If
 
                 Result.Finalise(ErrorMsg, dtCmdStart)
 
             Catch sqlex As SqlClient.SqlException
-                Result.Finalise(ErrorMsg, dtCmdStart, sqlEx:=sqlex)
+                Result.Finalise(ErrorMsg, dtCmdStart, sqlException:=sqlex)
             Catch ex As Exception
                 'Note that there was an error during processing
-                Result.Finalise(ErrorMsg, dtCmdStart, ex:=ex)
+                Result.Finalise(ErrorMsg, dtCmdStart, exception:=ex)
             Finally
                 ' This is in Finally, so related caches expire after both successful and failed
                 ' saves.
@@ -336,7 +336,7 @@ Public Class API
                 oCmd = New SqlClient.SqlCommand With {
                         .Connection = oConn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.Config.AppConfig.ct_ClientDelete),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16153),
                         .CommandText = Result.ProcName
                     }
                 oCmd.Parameters.AddRange(oParams.ToArray)
@@ -347,16 +347,16 @@ Public Class API
                 ' expiry.
                 If Not APSV.IsWeb Then
                     ' A regular client will maintain its own cache expiry
-                    APSV.DataLayer.DBWebCacheExpiry.Save(Enums.Config.AppConfig.ct_ClientDelete)
+                    APSV.DataLayer.DBWebCacheExpiry.Save(16153)
                 End If
 
                 Result.Finalise(ErrorMsg, dtCmdStart)
 
             Catch sqlex As SqlClient.SqlException
-                Result.Finalise(ErrorMsg, dtCmdStart, sqlEx:=sqlex)
+                Result.Finalise(ErrorMsg, dtCmdStart, sqlException:=sqlex)
             Catch ex As Exception
                 'Note that there was an error during processing
-                Result.Finalise(ErrorMsg, dtCmdStart, ex:=ex)
+                Result.Finalise(ErrorMsg, dtCmdStart, exception:=ex)
             Finally
                 ' This is in Finally, so related caches expire after both successful and failed
                 ' deletes.

@@ -238,7 +238,7 @@ End Class
 
 #Region "Cache Item Object"
 
-Public Class CacheItem
+Partial Public Class CacheItem
 	Inherits Common.DAL.Framework.CacheItem
   
 	Public Property ClientInvoiceDebitLineID As Integer?
@@ -262,8 +262,72 @@ Public Class CacheItem
   
 	End Sub
 
+
+' <summary>
+' This class represents a single item in the cache
+' </summary>
+
+
+
+	''' <summary>
+	''' This property provides access to the sprocs parameters for linq execution 
+	''' </summary>
+	''' <remarks>
+	''' This property simply creates the required sqlparameters collection on demand 
+	''' when the cacheitem class is called
+	''' </remarks>
+	Public ReadOnly Property LinqParameters() As List(Of SqlParameter)
+		Get
+			' Copies into a separate list, so adding to the result leaves SQLParameters untouched.
+			Dim result As New List(Of SqlParameter)
+			result.AddRange(SQLParameters)
+			Return result
+		End Get
+	End Property
+
 End Class
 
 #End Region
 
+End Namespace
+
+Namespace Silos.ClientInvoiceDebitLine
+Public Class CacheExpiry
+	''' <summary>
+	''' Clears every invoice-related cache so none keeps serving rows read before the save. Keep
+	''' this list in step with ExpireDeleteRelatedCache, which clears the same set.
+	''' </summary>
+	Public Shared Sub ExpireSaveRelatedCache()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_EmailList.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_InvoiceWebList.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_List.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_Search.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_StatementWebList.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_Web.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceDebitLine.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceDebitLine_List.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceQuery.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceQuery_List.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceSummaryLine_FullList.CacheItemList.Clear()
+	End Sub
+	''' <summary>
+	''' Clears the same caches as ExpireSaveRelatedCache, so a deleted line disappears from every
+	''' cached invoice view.
+	''' </summary>
+	Public Shared Sub ExpireDeleteRelatedCache()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_EmailList.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_InvoiceWebList.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_List.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_Search.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_StatementWebList.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_Web.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceDebitLine.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceDebitLine_List.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceQuery.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceQuery_List.CacheItemList.Clear()
+		GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceSummaryLine_FullList.CacheItemList.Clear()
+	End Sub
+End Class
 End Namespace

@@ -134,7 +134,7 @@ Namespace Silos.ClientInvoiceLine_AssetActivity
         ''' </summary>
         Public ReadOnly Property SQLParameters() As List(Of SqlParameter)
             Get
-                Return New List(Of SqlParameter) From {ParameterHelper.CreateParameter("ClientInvoiceID", Data.SqlDbType.Int, ParameterDirection.Input, ClientInvoiceID)}
+                Return New List(Of SqlParameter) From {ParameterHelper.CreateParameter("ClientInvoiceID", SqlDbType.Int, ParameterDirection.Input, ClientInvoiceID)}
             End Get
         End Property
         Public ReadOnly Property LinqParameters() As List(Of SqlParameter)

@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Imports GALROREN.Common.DAL.Framework
 Imports GALROREN.Common.Helpers
 Imports GALROREN.Common.Helpers.GeneralHelpers
-Imports System.Data.SqlClient
+Imports Microsoft.Data.SqlClient
 
 Namespace Silos.ClientInvoiceLine_ClientInvoiceSummary
 ''' <summary>

@@ -20,7 +20,7 @@ Namespace Silos.ClientInvoiceLine_CostPlusTransport
       Get
         ' Built anew on every read, so each caller gets its own list.
         Dim ReturnValue As New List(Of Microsoft.Data.SqlClient.SqlParameter) From {
-            CreateParameter("ClientInvoiceID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ClientInvoiceID)
+            CreateParameter("ClientInvoiceID", SqlDbType.Int, ParameterDirection.Input, ClientInvoiceID)
           }
         Return ReturnValue
       End Get

@@ -79,9 +79,9 @@ Public Class API
 				' Ticks are 100-nanosecond units, so entries created within the same tick share an
 				' id.
 				ci.CacheItemID = Date.Now.Ticks
-				ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(APSV.DataLayer.APIEnum.ClientInvoiceLine_PalletStorage_Get)
-				ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(APSV.DataLayer.APIEnum.ClientInvoiceLine_PalletStorage_Get)
-				ci.MaxRows = APSV.DataLayer.GetMaxRows(APSV.DataLayer.APIEnum.ClientInvoiceLine_PalletStorage_Get)
+				ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22269)
+				ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22269)
+				ci.MaxRows = APSV.DataLayer.GetMaxRows(22269)
 
 				Dim cn As New Connection
 				Dim cmd As SqlClient.SqlCommand

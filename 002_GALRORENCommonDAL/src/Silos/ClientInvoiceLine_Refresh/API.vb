@@ -76,7 +76,7 @@ Namespace Silos.ClientInvoiceLine_Refresh
 
 					cmd.Connection = conn.Conn
 					cmd.CommandType = CommandType.StoredProcedure
-					cmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(Enums.ProcID.usp_ProcessClientInvoiceLine_Refresh))
+					cmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(21669))
 					cmd.CommandText = ProcResult.ProcName
 					cmd.Parameters.AddRange(LinqParameters.ToArray)
 
@@ -89,7 +89,7 @@ Namespace Silos.ClientInvoiceLine_Refresh
 
 					' This runs only outside the web and only after ExecuteNonQuery has returned
 					' without an exception.
-					If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(Enums.ProcID.usp_ProcessClientInvoiceLine_Refresh)
+					If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(21669)
 
 					ProcResult.Finalise(ErrorMessage, StartTime, Nothing, Nothing, Nothing, False)
 				Catch ex As SqlClient.SqlException

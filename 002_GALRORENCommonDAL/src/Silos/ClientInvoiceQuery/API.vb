@@ -225,7 +225,7 @@ Namespace Silos.ClientInvoiceQuery
         'standard area check security
         If WebUID.HasValue Then
 
-          Dim res = GALROREN.Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.[Get](WebUID)
+          Dim res As Framework.CacheItem = GALROREN.Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.[Get](WebUID)
           If Not res.Success Then
             procResult.Finalise(userName, Nothing, res.ExtendedErrorMessage, Nothing, Nothing, False)
             Return procResult
@@ -352,7 +352,7 @@ Namespace Silos.ClientInvoiceQuery
         'standard area check security
         If WebUID.HasValue Then
 
-          Dim res = GALROREN.Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.[Get](WebUID)
+          Dim res As Framework.CacheItem = GALROREN.Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.[Get](WebUID)
           If Not res.Success Then
             procResult.Finalise(userName, Nothing, res.ExtendedErrorMessage, Nothing, Nothing, False)
             Return procResult

@@ -116,9 +116,9 @@ Public Class API
                     vCI.Finalise(ProcCallerMemberName, SQLStartTicks)
 
                 Catch ex As SqlClient.SqlException
-                    vCI.Finalise(ProcCallerMemberName, SQLStartTicks, sqlex:=ex)
+                    vCI.Finalise(ProcCallerMemberName, SQLStartTicks, sqlException:=ex)
                 Catch ex As Exception
-                    vCI.Finalise(ProcCallerMemberName, SQLStartTicks, ex:=ex)
+                    vCI.Finalise(ProcCallerMemberName, SQLStartTicks, exception:=ex)
                 Finally
                     oDALConn?.CloseConn()
                     oDALConn.Dispose()
@@ -203,9 +203,9 @@ Public Class API
                 ProcResult.Finalise(ProcCallerMemberName, SQLStartTicks)
 
             Catch ex As SqlClient.SqlException
-                ProcResult.Finalise(ProcCallerMemberName, SQLStartTicks, sqlex:=ex)
+                ProcResult.Finalise(ProcCallerMemberName, SQLStartTicks, sqlException:=ex)
             Catch ex As Exception
-                ProcResult.Finalise(ProcCallerMemberName, SQLStartTicks, ex:=ex)
+                ProcResult.Finalise(ProcCallerMemberName, SQLStartTicks, exception:=ex)
             Finally
                 ' Runs even when the save fails, so related caches are cleared on every attempt.
                 ClientInvoiceQueryFile.CacheExpiry.ExpireSaveRelatedCache()
@@ -266,9 +266,9 @@ Public Class API
                 ProcResult.Finalise(ProcCallerMemberName, SQLStartTicks)
 
             Catch ex As SqlClient.SqlException
-                ProcResult.Finalise(ProcCallerMemberName, SQLStartTicks, sqlex:=ex)
+                ProcResult.Finalise(ProcCallerMemberName, SQLStartTicks, sqlException:=ex)
             Catch ex As Exception
-                ProcResult.Finalise(ProcCallerMemberName, SQLStartTicks, ex:=ex)
+                ProcResult.Finalise(ProcCallerMemberName, SQLStartTicks, exception:=ex)
             Finally
                 ' Runs even when the delete fails, so related caches are cleared on every attempt.
                 CacheExpiry.ExpireDeleteRelatedCache()

@@ -23,7 +23,7 @@ Namespace Silos.ClientInvoiceQuery_List
     Default Public ReadOnly Property CacheExists(id As Long) As Boolean
       Get
         ' True only when exactly one cached entry has this CacheItemID.
-        Return CacheItemList.Count(Function(item) item.CacheItemID = id) = 1
+        Return CacheItemList.AsEnumerable.Count(Function(item) item.CacheItemID = id) = 1
       End Get
     End Property
 
@@ -78,9 +78,9 @@ Namespace Silos.ClientInvoiceQuery_List
         If item.MasterData Is Nothing Then
           ' The current time in ticks serves as the ID of the new cache entry.
           item.CacheItemID = Date.Now.Ticks
-          item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(APSV.DataLayer.DataConnectionID.APps)
-          item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(APSV.DataLayer.DataConnectionID.APps)
-          item.MaxRows = APSV.DataLayer.GetMaxRows(APSV.DataLayer.DataConnectionID.APps)
+          item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22184)
+          item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22184)
+          item.MaxRows = APSV.DataLayer.GetMaxRows(22184)
           Dim _Connection As New Connection
           Dim sqlCmd As SqlCommand
           Dim dataAdapter As New SqlDataAdapter

@@ -108,9 +108,9 @@ Namespace Silos.ClientInvoiceStatus
           With CacheItem
             ' The tick count doubles as the entry id.
             .CacheItemID = Date.Now.Ticks
-            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(Framework.Enums.CachedViewType.ClientInvoiceStatus)
-            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Framework.Enums.CachedViewType.ClientInvoiceStatus)
-            .MaxRows = APSV.DataLayer.GetMaxRows(Framework.Enums.CachedViewType.ClientInvoiceStatus)
+            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(21700)
+            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21700)
+            .MaxRows = APSV.DataLayer.GetMaxRows(21700)
           End With
 
           Dim conn = New Framework.Connection()
@@ -162,9 +162,9 @@ Namespace Silos.ClientInvoiceStatus
             CacheItem.Finalise(compositeUsername, Start)
 
           Catch sqlex As SqlException
-            CacheItem.Finalise(compositeUsername, Start, sqlEx:=sqlex)
+            CacheItem.Finalise(compositeUsername, Start, sqlException:=sqlex)
           Catch ex As Exception
-            CacheItem.Finalise(compositeUsername, Start, ex:=ex)
+            CacheItem.Finalise(compositeUsername, Start, exception:=ex)
           Finally
             If conn IsNot Nothing Then
               conn.CloseConn()

@@ -83,9 +83,9 @@ Namespace Silos.ClientInvoiceSummaryLine
           With CacheItem
             ' The tick count doubles as the entry id.
             .CacheItemID = Date.Now.Ticks
-            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(Framework.Enums.CachedViewType.ClientInvoiceSummaryLine)
-            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Framework.Enums.CachedViewType.ClientInvoiceSummaryLine)
-            .MaxRows = APSV.DataLayer.GetMaxRows(Framework.Enums.CachedViewType.ClientInvoiceSummaryLine)
+            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(22208)
+            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22208)
+            .MaxRows = APSV.DataLayer.GetMaxRows(22208)
           End With
 
           Dim conn = New Framework.Connection()
@@ -137,9 +137,9 @@ Namespace Silos.ClientInvoiceSummaryLine
             CacheItem.Finalise(compositeUsername, Start)
 
           Catch sqlex As SqlException
-            CacheItem.Finalise(compositeUsername, Start, sqlEx:=sqlex)
+            CacheItem.Finalise(compositeUsername, Start, sqlException:=sqlex)
           Catch ex As Exception
-            CacheItem.Finalise(compositeUsername, Start, ex:=ex)
+            CacheItem.Finalise(compositeUsername, Start, exception:=ex)
           Finally
             If conn IsNot Nothing Then
               conn.CloseConn()

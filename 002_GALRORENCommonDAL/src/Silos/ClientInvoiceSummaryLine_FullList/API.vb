@@ -71,9 +71,9 @@ Public Class API
 
                 ' Ticks give each fetch its own id, which keeps the count in CacheExists at one.
                 newItem.CacheItemID = Date.Now.Ticks ''Setting the current cachedate
-                newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(CACHENAME_ClientInvoiceSummaryLine_FullList)
-                newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(CACHENAME_ClientInvoiceSummaryLine_FullList)
-                newItem.MaxRows = APSV.DataLayer.GetMaxRows(CACHENAME_ClientInvoiceSummaryLine_FullList)
+                newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22274)
+                newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22274)
+                newItem.MaxRows = APSV.DataLayer.GetMaxRows(22274)
 
                 Dim dbConn As New GALROREN.Common.DAL.Framework.Connection
                 Dim sqlDA As New SqlClient.SqlDataAdapter

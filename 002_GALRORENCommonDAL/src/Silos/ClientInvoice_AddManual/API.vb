@@ -99,7 +99,7 @@ Public Class API
       Catch ex1 As SqlException
         procResult.Finalise(cacheID, ts, sqlException:=ex1)
       Catch ex2 As Exception
-        procResult.Finalise(cacheID, ts, nonSqlException:=ex2)
+        procResult.Finalise(cacheID, ts, exception:=ex2)
       Finally
         procResult.Information = Me._infoMessage
 

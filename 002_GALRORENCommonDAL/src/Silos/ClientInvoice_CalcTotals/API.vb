@@ -54,14 +54,14 @@ Namespace Silos.ClientInvoice_CalcTotals
                 ' row security for ClientID. The first failure returns. Failures after the lookup
                 ' record securityUser.
                 If WebUID.HasValue Then
-                    Dim response = APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
+                    Dim response As Framework.CacheItem = APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
                     If Not response.Success Then
                         res.Finalise(securityUser, , response.ExtendedErrorMessage)
                         Return res
                     End If
                     ' Assumes a successful lookup returns at least one row.
                     securityUser = response.Data.Rows(0).Field(Of String)(Silos.DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
-                    response = APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(ModuleUID.SalesOrderAddEdit, response.Data.Rows(0).Field(Of Integer)(Silos.DBUser_DALSecurity.Fields.USERROLEID))
+                    response = APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, response.Data.Rows(0).Field(Of Integer)(Silos.DBUser_DALSecurity.Fields.USERROLEID))
                     If Not response.Success Then
                         res.Finalise(securityUser, , response.ExtendedErrorMessage)
                         Return res
@@ -92,7 +92,7 @@ Namespace Silos.ClientInvoice_CalcTotals
                     If Not con.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(con.ConnectionError)
                     cmd.Connection = con.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(ProcUID.spProcessClientInvoice_CalcTotals))
+                    cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(21837))
                     cmd.CommandText = res.ProcName
                     cmd.Parameters.AddRange(sqlParams.ToArray)
                     _infoMessage = New StringBuilder()
@@ -102,7 +102,7 @@ Namespace Silos.ClientInvoice_CalcTotals
                     cmd.ExecuteNonQuery()
                     ' Recorded only for non-web callers, and only when the procedure did not
                     ' throw.
-                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(ProcUID.spProcessClientInvoice_CalcTotals)
+                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(21837)
                     res.Finalise(securityUser, startTicks)
                 Catch ex As SqlException
                     ' SqlException must stay ahead of the general catch, or it would never reach

@@ -13,17 +13,17 @@ Namespace Silos.ClientInvoice_List
       Get
         ' A new list is built on each read, so changes to it do not reach this item.
         Return New List(Of SqlParameter) From {
-        CreateParameter("InvoiceDateFrom", Data.SqlDbType.Date, ParameterDirection.Input, InvoiceDateFrom),
-         CreateParameter("InvoiceDateTo", Data.SqlDbType.Date, ParameterDirection.Input, InvoiceDateTo),
-         CreateParameter("StatementDateFrom", Data.SqlDbType.Date, ParameterDirection.Input, StatementDateFrom),
-         CreateParameter("StatementDateTo", Data.SqlDbType.Date, ParameterDirection.Input, StatementDateTo),
-         CreateParameter("ClientID", Data.SqlDbType.Int, ParameterDirection.Input, ClientID),
-         CreateParameter("ClientInvoiceGroupID", Data.SqlDbType.Int, ParameterDirection.Input, ClientInvoiceGroupID),
-         CreateParameter("ClientInvoiceGroupTypeID", Data.SqlDbType.Int, ParameterDirection.Input, ClientInvoiceGroupTypeID),
-         CreateParameter("InvoiceTypeID", Data.SqlDbType.Int, ParameterDirection.Input, InvoiceTypeID),
-         CreateParameter("SalesOrderID", Data.SqlDbType.Int, ParameterDirection.Input, SalesOrderID),
-         CreateParameter("InvoiceRef", Data.SqlDbType.VarChar, ParameterDirection.Input, InvoiceRef),
-         CreateParameter("FilterInvoiceStatusID", Data.SqlDbType.Int, ParameterDirection.Input, FilterInvoiceStatusID)
+        CreateParameter("InvoiceDateFrom", SqlDbType.Date, ParameterDirection.Input, InvoiceDateFrom),
+         CreateParameter("InvoiceDateTo", SqlDbType.Date, ParameterDirection.Input, InvoiceDateTo),
+         CreateParameter("StatementDateFrom", SqlDbType.Date, ParameterDirection.Input, StatementDateFrom),
+         CreateParameter("StatementDateTo", SqlDbType.Date, ParameterDirection.Input, StatementDateTo),
+         CreateParameter("ClientID", SqlDbType.Int, ParameterDirection.Input, ClientID),
+         CreateParameter("ClientInvoiceGroupID", SqlDbType.Int, ParameterDirection.Input, ClientInvoiceGroupID),
+         CreateParameter("ClientInvoiceGroupTypeID", SqlDbType.Int, ParameterDirection.Input, ClientInvoiceGroupTypeID),
+         CreateParameter("InvoiceTypeID", SqlDbType.Int, ParameterDirection.Input, InvoiceTypeID),
+         CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, SalesOrderID),
+         CreateParameter("InvoiceRef", SqlDbType.VarChar, ParameterDirection.Input, InvoiceRef),
+         CreateParameter("FilterInvoiceStatusID", SqlDbType.Int, ParameterDirection.Input, FilterInvoiceStatusID)
              }
       End Get
     End Property

@@ -54,7 +54,7 @@ Public Class CacheItem
         End With
         Dim clientIDListForWebUser As New List(Of Integer?)
         If WebUID.HasValue Then
-            clientIDListForWebUser = APSV.DataLayer.RowSecurity.Get(WebUID:=WebUID).Data.DistinctValues(Of Integer?)(RowSecurity.Fields.CLIENTID)
+            clientIDListForWebUser = APSV.DataLayer.RowSecurity.Get(DBUserID:=WebUID).Data.DistinctValues(Of Integer?)(RowSecurity.Fields.CLIENTID)
 
         End If
         'do any filtering here using LINQ

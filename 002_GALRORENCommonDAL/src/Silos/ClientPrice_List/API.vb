@@ -126,9 +126,9 @@ Namespace Silos.ClientPrice_List
 
 					'=== Transfer latest options from disk and/or caller ==================================
 
-					resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.MessageNo.ClientPrice_List)
-					resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.MessageNo.ClientPrice_List)
-					resultItem.MaxRows = APSV.DataLayer.GetMaxRows(Enums.MessageNo.ClientPrice_List)
+					resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21542)
+					resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21542)
+					resultItem.MaxRows = APSV.DataLayer.GetMaxRows(21542)
 
 					'=== Execute the SP ===================================================================
 

@@ -134,9 +134,9 @@ Public Class API
           sp.Finalise(Status, dtStarted)
 
         Catch ex As SqlException
-          sp.Finalise(Status, dtStarted, Sql:=ex)
+          sp.Finalise(Status, dtStarted, sqlException:=ex)
         Catch ex As Exception
-          sp.Finalise(Status, dtStarted, Ex:=ex)
+          sp.Finalise(Status, dtStarted, exception:=ex)
         Finally
           conn?.CloseConn()
           conn.Dispose()

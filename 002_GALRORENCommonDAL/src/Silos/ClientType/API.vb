@@ -80,9 +80,9 @@ Public Class API
                 Result.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row cap are read from config only when fetching, so a reused
                 ' item keeps the values from when it was loaded.
-                Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.Config.AppConfig.ct_ClientType)
-                Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.Config.AppConfig.ct_ClientType)
-                Result.MaxRows = APSV.DataLayer.GetMaxRows(Enums.Config.AppConfig.ct_ClientType)
+                Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16137)
+                Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16137)
+                Result.MaxRows = APSV.DataLayer.GetMaxRows(16137)
 
                 Dim oConn As New DAL.Framework.Connection
                 Dim oCmd As SqlClient.SqlCommand
@@ -134,10 +134,10 @@ Public Class API
                     Result.Finalise(ErrorMsg, dtCmdStart)
 
                 Catch sqlex As SqlClient.SqlException
-                    Result.Finalise(ErrorMsg, dtCmdStart, sqlEx:=sqlex)
+                    Result.Finalise(ErrorMsg, dtCmdStart, sqlException:=sqlex)
                 Catch ex As Exception
                     'Note that was an error getting the data
-                    Result.Finalise(ErrorMsg, dtCmdStart, ex:=ex)
+                    Result.Finalise(ErrorMsg, dtCmdStart, exception:=ex)
                 Finally
                     If oConn IsNot Nothing Then
                         oConn.CloseConn()

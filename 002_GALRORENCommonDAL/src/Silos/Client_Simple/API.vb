@@ -4,7 +4,6 @@ Imports GALROREN.Common.Helpers
 Imports GALROREN.Common.DAL.Helpers
 Imports Microsoft.Data
 Imports System.ComponentModel
-Imports System.Data
 Imports System.Linq
 
 Namespace Silos.Client_Simple

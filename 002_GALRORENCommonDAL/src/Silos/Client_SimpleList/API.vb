@@ -52,13 +52,13 @@ Public Class API
 
         ' This is set before any early return, so every call counts as activity, even one that
         ' runs no query.
-        Helpers.APSV.LastActivityDateTime = Date.Now
+        Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
         Try
 
             ' In web mode a call without a user loads and returns no data, so rows are never shown
             ' without row security.
-            If (Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue) Then
+            If (Common.Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue) Then
                 ci.Finalise(Nothing, Nothing, Nothing, Nothing, Nothing, True)
 
                 Return ci
@@ -66,7 +66,7 @@ Public Class API
 
             'Get user name
             If WebUID.HasValue Then
-                Dim rsCI = Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
+                Dim rsCI = Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
                 If Not rsCI.Success Then
                     ci.Finalise(userName, Nothing, rsCI.ExtendedErrorMessage, Nothing, Nothing, False)
 
@@ -86,15 +86,15 @@ Public Class API
                 ' A truncated item lacks rows past the limit, which a different filter might need.
                 ' It is reused only for identical filters.
                 If item.IsMaxRows Then
-                    If Not Helpers.GeneralHelpers.ExactMatch(item.ClientID, ClientID) _
-                    OrElse Not Helpers.GeneralHelpers.ExactMatch(item.IsActive, IsActive) _
-                    OrElse Not Helpers.GeneralHelpers.ExactMatch(item.IsNotOther, IsNotOther) _
-                    OrElse Not Helpers.GeneralHelpers.ExactMatch(item.HasClientAssetImport, HasClientAssetImport) _
-                    OrElse Not Helpers.GeneralHelpers.ExactMatch(item.HasServiceContract, HasServiceContract) _
-                    OrElse Not Helpers.GeneralHelpers.ExactMatch(item.HasActiveConfirmedServiceContract, HasActiveConfirmedServiceContract) _
-                    OrElse Not Helpers.GeneralHelpers.ExactMatch(item.IsManufacturer, IsManufacturer) _
-                    OrElse Not Helpers.GeneralHelpers.ExactMatch(item.IsMixedRepatStockCage, IsMixedRepatStockCage) _
-                    OrElse Not Helpers.GeneralHelpers.ExactMatch(item.HasClientInvoiceLineType, HasClientInvoiceLineType) Then
+                    If Not Common.Helpers.GeneralHelpers.ExactMatch(item.ClientID, ClientID) _
+                    OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.IsActive, IsActive) _
+                    OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.IsNotOther, IsNotOther) _
+                    OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasClientAssetImport, HasClientAssetImport) _
+                    OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasServiceContract, HasServiceContract) _
+                    OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasActiveConfirmedServiceContract, HasActiveConfirmedServiceContract) _
+                    OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.IsManufacturer, IsManufacturer) _
+                    OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.IsMixedRepatStockCage, IsMixedRepatStockCage) _
+                    OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasClientInvoiceLineType, HasClientInvoiceLineType) Then
                         Continue For
                     End If
 
@@ -106,7 +106,7 @@ Public Class API
                 ' ApplyLinq narrows it further. For example, a cached IsActive False (all clients)
                 ' serves an IsActive True request, but a cached IsActive True cannot serve
                 ' IsActive False.
-                If item.ClientID IsNot Nothing AndAlso Not Helpers.GeneralHelpers.ExactMatch(item.ClientID, ClientID) Then Continue For
+                If item.ClientID IsNot Nothing AndAlso Not Common.Helpers.GeneralHelpers.ExactMatch(item.ClientID, ClientID) Then Continue For
                 If item.IsActive AndAlso item.IsActive <> IsActive Then Continue For
                 If item.IsNotOther AndAlso item.IsNotOther <> IsNotOther Then Continue For
                 If item.HasClientAssetImport AndAlso item.HasClientAssetImport <> HasClientAssetImport Then Continue For
@@ -124,9 +124,9 @@ Public Class API
             If ci.MasterData Is Nothing Then
                 ci.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row limit are read with the same key.
-                ci.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(16193)
-                ci.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(16193)
-                ci.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(16193)
+                ci.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16193)
+                ci.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16193)
+                ci.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16193)
 
                 Dim conn As New Framework.Connection
                 Dim cmd As SqlClient.SqlCommand
@@ -140,7 +140,7 @@ Public Class API
                 ci.Parameters = ci.SQLParameters
 
                 Try
-                    Helpers.APSV.ShowDALHourGlass?.Invoke()
+                    Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
                     ' An open failure becomes an exception, so it is reported through the general
                     ' Catch below.
@@ -189,7 +189,7 @@ Public Class API
             End If
 
             ' This also fires when a truncated item comes from the cache.
-            If ci.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(ci)
+            If ci.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(ci)
 
             ' The cached item is left unchanged. The caller receives a new item holding the
             ' filtered copy.
@@ -197,7 +197,7 @@ Public Class API
         Finally
             ' This runs on every exit, including early returns where the hourglass was never
             ' shown.
-            Helpers.APSV.HideDALHourGlass?.Invoke()
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke()
         End Try
 
     End Function

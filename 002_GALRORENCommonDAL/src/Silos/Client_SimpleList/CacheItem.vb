@@ -104,7 +104,7 @@ Public Class CacheItem
         If WebUID.HasValue Then
             ' Row security is looked up only for a web user. Without one, no client restriction
             ' applies.
-            ClientIDList = Helpers.GeneralHelpers.DistinctValues(Of Integer?)(Helpers.APSV.DataLayer.RowSecurity.Get(Nothing, WebUID, False, True).Data, RowSecurity.Fields.CLIENTID)
+            ClientIDList = Common.Helpers.GeneralHelpers.DistinctValues(Of Integer?)(Common.Helpers.APSV.DataLayer.RowSecurity.Get(Nothing, WebUID, False, True).Data, RowSecurity.Fields.CLIENTID)
         End If
 
         ' LinqParameters is never empty, so filtering always runs here.

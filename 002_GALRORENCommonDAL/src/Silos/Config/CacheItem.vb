@@ -60,7 +60,7 @@ Public Class CacheItem
             Try
                 rows = MasterData.AsEnumerable.Where(Function(row)
                                                          Return ((
-                                                                (ConfigID Is Nothing OrElse (ConfigID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CONFIGID) = ConfigID))
+                                                                (ConfigID Is Nothing OrElse (ConfigID IsNot Nothing AndAlso Nullable.Equals(row.Field(Of Integer?)(Fields.CONFIGID), ConfigID)))
                                                                 ))
                                                      End Function).Select(Function(row) row)
 

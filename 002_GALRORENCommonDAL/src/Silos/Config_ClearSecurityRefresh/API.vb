@@ -31,7 +31,7 @@ Namespace Silos.Config_ClearSecurityRefresh
             Dim sqlParams As New List(Of Microsoft.Data.SqlClient.SqlParameter)
             Dim params As String = Nothing
 
-            Helpers.APSV.LastActivityDateTime = DateTime.Now
+            Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
             Try
 
@@ -40,7 +40,7 @@ Namespace Silos.Config_ClearSecurityRefresh
                 result.RootName = "Config_ClearSecurityRefresh"
                 result.Parameters = sqlParams
                 result.ProcType = DAL.Constants.Enums.ProcType.PROCESS
-                Helpers.APSV.ShowDALHourGlass?.Invoke()
+                Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
                 Dim Conn As New Framework.Connection
                 Dim sqlCmd As New Microsoft.Data.SqlClient.SqlCommand
@@ -54,7 +54,7 @@ Namespace Silos.Config_ClearSecurityRefresh
 
                     sqlCmd.Connection = Conn.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
-                    sqlCmd.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(Silos.Constants.Enums.SiloDatabase.CycleResults)
+                    sqlCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16064)
                     sqlCmd.CommandText = result.ProcName
                     sqlCmd.Parameters.AddRange(sqlParams.ToArray)
 
@@ -67,8 +67,8 @@ Namespace Silos.Config_ClearSecurityRefresh
                     sqlCmd.ExecuteNonQuery()
 
                     ' Reached only when the procedure succeeds, and skipped under web hosting.
-                    If Not Helpers.APSV.IsWeb Then
-                        Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(Silos.Constants.Enums.SiloDatabase.CycleResults)
+                    If Not Common.Helpers.APSV.IsWeb Then
+                        Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(16064)
                     End If
 
                     result.Finalise(params, start, Nothing, Nothing, Nothing, False)
@@ -93,7 +93,7 @@ Namespace Silos.Config_ClearSecurityRefresh
                 Return result
             Finally
                 ' The hourglass is hidden even if building the result throws.
-                Helpers.APSV.HideDALHourGlass?.Invoke()
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke()
             End Try
         End Function
 

@@ -36,7 +36,7 @@ Namespace Silos.Config_ConveyorModeID
             Get
                 ' True only when exactly one cached item has this id; no match and a duplicate id
                 ' both give False.
-                Return CacheItemList.Count(Function(item) (item.CacheItemID = id)) = 1
+                Return CacheItemList.AsEnumerable.Count(Function(item) (item.CacheItemID = id)) = 1
             End Get
         End Property
 #End Region

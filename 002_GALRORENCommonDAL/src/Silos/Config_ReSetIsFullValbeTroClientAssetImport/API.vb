@@ -47,7 +47,7 @@ Namespace Silos.Config_ReSetIsFullValbeTroClientAssetImport
             Dim SprocParameters As New List(Of SqlClient.SqlParameter)
             Dim paramExceptions As String = Nothing
 
-            Helpers.LastActivityDateTime = Date.Now
+            APSV.LastActivityDateTime = Date.Now
             Try
                 Dim procResult As New ProcResult With {
                     .ProcName = "usp_System_ProcessConfig_ReSetIsFullValbeTroClientAssetImport",
@@ -56,7 +56,7 @@ Namespace Silos.Config_ReSetIsFullValbeTroClientAssetImport
                     .ProcType = GALROREN.Common.DAL.Constants.Enums.ProcType.PROCESS
                 }
 
-                Helpers.ShowDALHourGlass?.Invoke()
+                APSV.ShowDALHourGlass?.Invoke()
 
                 Dim SQLConn As New GALROREN.Common.DAL.Framework.Connection
                 Dim SQLCmd As New SqlClient.SqlCommand
@@ -72,7 +72,7 @@ Namespace Silos.Config_ReSetIsFullValbeTroClientAssetImport
                     SQLCmd.CommandType = Data.CommandType.StoredProcedure
                     ' A Nothing override falls back to the configured timeout; an override of 0
                     ' means SqlCommand waits without limit.
-                    SQLCmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Helpers.DataLayer.GetQueryTimeout(21391))
+                    SQLCmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(21391))
                     SQLCmd.CommandText = procResult.ProcName
                     SQLCmd.Parameters.AddRange(SprocParameters.ToArray)
 
@@ -85,7 +85,7 @@ Namespace Silos.Config_ReSetIsFullValbeTroClientAssetImport
 
                     ' Reached only after the procedure succeeds, so a failed run saves no cache
                     ' expiry.
-                    If Not Helpers.IsWeb Then Helpers.DataLayer.DBWebCacheExpiry.Save(21391)
+                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(21391)
 
                     procResult.Finalise(paramExceptions, ProcTicks, Nothing, Nothing, Nothing, False)
 
@@ -101,7 +101,7 @@ Namespace Silos.Config_ReSetIsFullValbeTroClientAssetImport
                         RemoveHandler SQLCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     End If
                     ' Runs on success and failure alike.
-                    Silos.CacheExpiry.ExpireProcessRelatedCache()
+                    CacheExpiry.ExpireProcessRelatedCache()
                     If SQLConn IsNot Nothing Then SQLConn.CloseConn()
                     SQLConn.Dispose()
 
@@ -112,7 +112,7 @@ Namespace Silos.Config_ReSetIsFullValbeTroClientAssetImport
             Finally
                 ' Hides the busy indicator even when an error is raised before or after the inner
                 ' block.
-                Helpers.HideDALHourGlass?.Invoke()
+                APSV.HideDALHourGlass?.Invoke()
 
             End Try
 

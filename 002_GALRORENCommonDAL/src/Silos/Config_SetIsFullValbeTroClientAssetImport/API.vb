@@ -51,7 +51,7 @@ Namespace Silos.Config_SetIsFullValbeTroClientAssetImport
                 proc.ProcType = ProcType.PROCESS
 
                 'Start the hour glass if it is web program
-                If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass()
+                If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass.Invoke()
 
                 ''---------------------------------------------------------------------------------
                 Using conn = New Connection()
@@ -112,7 +112,7 @@ Namespace Silos.Config_SetIsFullValbeTroClientAssetImport
             Finally
 
                 'Hide hour glass if it is web program
-                If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass()
+                If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass.Invoke()
 
             End Try
 

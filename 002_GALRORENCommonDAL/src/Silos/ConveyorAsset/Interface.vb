@@ -142,9 +142,9 @@ Public Class CacheItem
 		Get
 			Return New List(Of SqlClient.SqlParameter) From {
 			DAL.Helpers.ParameterHelper.CreateParameter(
-				ColumnName:="ConveyorAssetID",
-				SQLDbType:=SqlDbType.Int,
-				ParamDirection:=ParameterDirection.Input,
+				fieldName:="ConveyorAssetID",
+				sqlType:=SqlDbType.Int,
+				direction:=ParameterDirection.Input,
 				Value:=ConveyorAssetID)}
 		End Get
 	End Property

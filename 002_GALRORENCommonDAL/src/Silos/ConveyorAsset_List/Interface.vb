@@ -133,24 +133,24 @@ Public Class CacheItem
 			' same value, while the cache lookup still receives the full values including time.
 			Return New List(Of SqlClient.SqlParameter) From {
 			DAL.Helpers.ParameterHelper.CreateParameter(
-				ColumnName:="DateFrom",
-				SQLDbType:=SqlDbType.Date,
-				ParamDirection:=ParameterDirection.Input,
+				fieldName:="DateFrom",
+				sqlType:=SqlDbType.Date,
+				direction:=ParameterDirection.Input,
 				Value:=DateFrom),
 			DAL.Helpers.ParameterHelper.CreateParameter(
-				ColumnName:="DateTo",
-				SQLDbType:=SqlDbType.Date,
-				ParamDirection:=ParameterDirection.Input,
+				fieldName:="DateTo",
+				sqlType:=SqlDbType.Date,
+				direction:=ParameterDirection.Input,
 				Value:=DateTo),
 			DAL.Helpers.ParameterHelper.CreateParameter(
-				ColumnName:="DBSearchText",
-				SQLDbType:=SqlDbType.VarChar,
-				ParamDirection:=ParameterDirection.Input,
+				fieldName:="DBSearchText",
+				sqlType:=SqlDbType.VarChar,
+				direction:=ParameterDirection.Input,
 				Value:=DBSearchText),
 			DAL.Helpers.ParameterHelper.CreateParameter(
-				ColumnName:="FilterConveyorStatusID",
-				SQLDbType:=SqlDbType.Int,
-				ParamDirection:=ParameterDirection.Input,
+				fieldName:="FilterConveyorStatusID",
+				sqlType:=SqlDbType.Int,
+				direction:=ParameterDirection.Input,
 				Value:=FilterConveyorStatusID)}
 		End Get
 	End Property

@@ -106,14 +106,14 @@ Public Class API
           ' Added only after a fill that did not throw, so a failed load caches nothing.
           CacheItemList.Add(result)
 
-          result.Finalise(procDescription:=description, startTime:=startTime)
+          result.Finalise(webUserName:=description, startTimer:=startTime)
 
         Catch ex As SqlException
           ' SqlException goes to ex. Any other failure, including a failed connection open, goes
           ' to exInfra.
-          result.Finalise(procDescription:=description, startTime:=startTime, ex:=ex)
+          result.Finalise(webUserName:=description, startTimer:=startTime, exception:=ex)
         Catch ex As Exception
-          result.Finalise(procDescription:=description, startTime:=startTime, exInfra:=ex)
+          result.Finalise(webUserName:=description, startTimer:=startTime, exception:=ex)
         Finally
           dbConnection?.CloseConn()
           dbConnection.Dispose()
@@ -131,7 +131,7 @@ Public Class API
       ' Also runs when a cached item is reused, so each read of a trimmed item reports the row
       ' limit again.
       If result.IsMaxRows Then
-        APSV.HandleDALIsMaxRows?.Invoke(obj:=result)
+        APSV.HandleDALIsMaxRows?.Invoke(result)
       End If
 
       Return result
@@ -156,9 +156,9 @@ Public Class API
     Try
 
       'NOTE: add the parameters
-      paramList.Add(ParameterHelper.CreateParameter(name:="ConveyorLaneID", type:=SqlDbType.Int, direction:=ParameterDirection.Input, value:=ConveyorLaneID))
-      paramList.Add(ParameterHelper.CreateParameter(name:="ConveyorLaneOwnerClientID", type:=SqlDbType.Int, direction:=ParameterDirection.InputOutput, value:=ConveyorLaneOwnerClientID))
-      paramList.Add(ParameterHelper.CreateParameter(name:="OwnerClientID", type:=SqlDbType.Int, direction:=ParameterDirection.Input, value:=OwnerClientID))
+      paramList.Add(ParameterHelper.CreateParameter(fieldName:="ConveyorLaneID", sqlType:=SqlDbType.Int, direction:=ParameterDirection.Input, value:=ConveyorLaneID))
+      paramList.Add(ParameterHelper.CreateParameter(fieldName:="ConveyorLaneOwnerClientID", sqlType:=SqlDbType.Int, direction:=ParameterDirection.InputOutput, value:=ConveyorLaneOwnerClientID))
+      paramList.Add(ParameterHelper.CreateParameter(fieldName:="OwnerClientID", sqlType:=SqlDbType.Int, direction:=ParameterDirection.Input, value:=OwnerClientID))
 
       result = New ProcResult With {.ProcName = "usp_SaveConveyorLaneOwnerClient", .RootName = "ConveyorLaneOwnerClient", .Parameters = paramList, .ProcType = Constants.Enums.ProcType.SAVE}
 
@@ -185,12 +185,12 @@ Public Class API
           result.ReturnValue = sqlComm.Parameters(String.Concat("@", "ConveyorLaneOwnerClientID")).Value
         End If
 
-        result.Finalise(procDescription:=description, startTime:=startTime)
+        result.Finalise(webUserName:=description, startTimer:=startTime)
 
       Catch ex As SqlException
-        result.Finalise(procDescription:=description, startTime:=startTime, ex:=ex)
+        result.Finalise(webUserName:=description, startTimer:=startTime, exception:=ex)
       Catch ex As Exception
-        result.Finalise(procDescription:=description, startTime:=startTime, exInfra:=ex)
+        result.Finalise(webUserName:=description, startTimer:=startTime, exception:=ex)
       Finally
         ' Runs in Finally, so caches are cleared after success and failure alike, and the next Get
         ' reloads.
@@ -220,7 +220,7 @@ Public Class API
     Try
 
       'NOTE: add the parameters
-      paramList.Add(ParameterHelper.CreateParameter(name:="ConveyorLaneOwnerClientID", type:=SqlDbType.Int, direction:=ParameterDirection.Input, value:=ConveyorLaneOwnerClientID))
+      paramList.Add(ParameterHelper.CreateParameter(fieldName:="ConveyorLaneOwnerClientID", sqlType:=SqlDbType.Int, direction:=ParameterDirection.Input, value:=ConveyorLaneOwnerClientID))
 
       result = New ProcResult With {.ProcName = "usp_DeleteConveyorLaneOwnerClient", .RootName = "ConveyorLaneOwnerClient", .Parameters = paramList, .ProcType = Constants.Enums.ProcType.DELETE}
 
@@ -239,12 +239,12 @@ Public Class API
 
         sqlComm.ExecuteNonQuery()
 
-        result.Finalise(procDescription:=description, startTime:=startTime)
+        result.Finalise(webUserName:=description, startTimer:=startTime)
 
       Catch ex As SqlException
-        result.Finalise(procDescription:=description, startTime:=startTime, ex:=ex)
+        result.Finalise(webUserName:=description, startTimer:=startTime, exception:=ex)
       Catch ex As Exception
-        result.Finalise(procDescription:=description, startTime:=startTime, exInfra:=ex)
+        result.Finalise(webUserName:=description, startTimer:=startTime, exception:=ex)
       Finally
         ' Cleared whether or not the delete succeeded.
         CacheExpiry.ExpireDeleteRelatedCache()

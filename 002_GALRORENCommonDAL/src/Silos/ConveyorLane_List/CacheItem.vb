@@ -39,7 +39,7 @@ Public Property IsError As Boolean
     Get
       Dim params As New List(Of SqlParameter) From
        {
-         ParameterHelper.CreateParameter("IsError", Data.SqlDbType.Bit, Data.ParameterDirection.Input, IsError)
+         ParameterHelper.CreateParameter("IsError", SqlDbType.Bit, ParameterDirection.Input, IsError)
        }
 
       Return params

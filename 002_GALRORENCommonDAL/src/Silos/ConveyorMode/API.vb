@@ -51,7 +51,7 @@ Public Class API
       ElseIf WebUID.HasValue Then
         Dim userCacheItem = APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
         If Not userCacheItem.Success Then
-          CacheItemLocal.Finalise(UserName, extendedErrorMessage:=userCacheItem.ExtendedErrorMessage)
+          CacheItemLocal.Finalise(UserName, errorMessage:=userCacheItem.ExtendedErrorMessage)
           Return CacheItemLocal
         Else
           ' A successful lookup must hold at least one row, or Rows(0) throws.

@@ -41,8 +41,8 @@ Public Property IsConveyorOutput As Boolean
     Get
       Dim params As New List(Of SqlParameter) From
        {
-         ParameterHelper.CreateParameter("ConveyorModeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ConveyorModeID),
-         ParameterHelper.CreateParameter("IsConveyorOutput", Data.SqlDbType.Bit, Data.ParameterDirection.Input, IsConveyorOutput)
+         ParameterHelper.CreateParameter("ConveyorModeID", SqlDbType.Int, ParameterDirection.Input, ConveyorModeID),
+         ParameterHelper.CreateParameter("IsConveyorOutput", SqlDbType.Bit, ParameterDirection.Input, IsConveyorOutput)
        }
 
       Return params

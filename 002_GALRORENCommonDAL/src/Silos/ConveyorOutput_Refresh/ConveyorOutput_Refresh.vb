@@ -10,9 +10,9 @@ Namespace Silos.ConveyorOutput_Refresh
 		''' cached and reloads from the database.
 		''' </summary>
 		Public Shared Sub ExpireProcessRelatedCache()
-			Helpers.APSV.DataLayer.ConveyorOutput.CacheItemList.Clear()
-			Helpers.APSV.DataLayer.ConveyorOutput_ByStockCageStockLocationID.CacheItemList.Clear()
-			Helpers.APSV.DataLayer.ConveyorOutput_StockCageStockLocationName.CacheItemList.Clear()
+			Common.Helpers.APSV.DataLayer.ConveyorOutput.CacheItemList.Clear()
+			Common.Helpers.APSV.DataLayer.ConveyorOutput_ByStockCageStockLocationID.CacheItemList.Clear()
+			Common.Helpers.APSV.DataLayer.ConveyorOutput_StockCageStockLocationName.CacheItemList.Clear()
 		End Sub
 
 	End Class
@@ -44,17 +44,17 @@ Namespace Silos.ConveyorOutput_Refresh
 			Dim parameters As New List(Of SqlClient.SqlParameter)
 			Dim beginContext As String = Nothing
 
-			Helpers.APSV.LastActivityDateTime = Date.Now
+			Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
 			Try
 				Execute = New ProcResult() With {
-					.ProcName = NameOf(Constants.Enums.ProcNameEnum.usp_ProcessConveyorOutput_Refresh),
+					.ProcName = "usp_ProcessConveyorOutput_Refresh",
 					.RootName = "ConveyorOutput_Refresh",
 					.Parameters = parameters,
 					.ProcType = Constants.Enums.ProcType.PROCESS
 				}
 
-				Helpers.APSV.ShowDALHourGlass?.Invoke()
+				Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
 				Dim conn As New Connection
 				Dim cmd As New SqlClient.SqlCommand
@@ -67,7 +67,7 @@ Namespace Silos.ConveyorOutput_Refresh
 						cmd.CommandType = CommandType.StoredProcedure
 						' A caller-supplied timeout takes precedence. Passing Nothing uses the
 						' configured timeout for this procedure.
-						cmd.CommandTimeout = If(OverrideQueryTimeout, Helpers.APSV.DataLayer.GetQueryTimeout(ProcessQueryTimeoutId.usp_ProcessConveyorOutput_Refresh))
+						cmd.CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(21893))
 						cmd.CommandText = Execute.ProcName
 						cmd.Parameters.AddRange(parameters.ToArray())
 
@@ -104,7 +104,7 @@ Namespace Silos.ConveyorOutput_Refresh
 			Finally
 				' The hourglass is hidden in the outer Finally, so it is hidden even if Finalise
 				' or the cache clear throws.
-				Helpers.APSV.HideDALHourGlass?.Invoke()
+				Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 			End Try
 		End Function
 

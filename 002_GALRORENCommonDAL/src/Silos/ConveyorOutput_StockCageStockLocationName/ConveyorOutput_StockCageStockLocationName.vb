@@ -31,13 +31,13 @@ Namespace Silos.ConveyorOutput_StockCageStockLocationName
 		''' should be invalidated and re-established by holding onto the <seealso cref="CacheItem.CacheItemID"/></remarks>
 		Public Function [Get](Optional ConveyorModeID As Integer? = Nothing) As CacheItem
 			Dim result As New CacheItem(ConveyorModeID) With {
-				.ProcName = NameOf(Constants.Enums.ProcNameEnum.usp_GetConveyorOutput_StockCageStockLocationName),
+				.ProcName = "usp_GetConveyorOutput_StockCageStockLocationName",
 				.RootName = "ConveyorOutput_StockCageStockLocationName",
 				.RootDisplayName = "ConveyorOutput_StockCageStockLocationName"
 			}
 			Dim beginContext As String = Nothing
 
-			Helpers.APSV.LastActivityDateTime = Date.Now
+			Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
 			Try
 				' Expired items are dropped before the lookup, so a stale table is never reused.
@@ -68,9 +68,9 @@ Namespace Silos.ConveyorOutput_StockCageStockLocationName
 					' The load time in ticks becomes the item's id. Callers compare it through
 					' CacheExists to detect that the item was replaced.
 					result.CacheItemID = Now.Ticks
-					result.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(ProcessQueryTimeoutId.usp_GetConveyorOutput_StockCageStockLocationName)
-					result.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(ProcessCacheExpiryMinsId.usp_GetConveyorOutput_StockCageStockLocationName)
-					result.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(ProcessMaxRowsId.usp_GetConveyorOutput_StockCageStockLocationName)
+					result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21922)
+					result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(21922)
+					result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(21922)
 					Dim conn As New Connection
 					Dim command As SqlClient.SqlCommand
 					Dim adapter As New SqlClient.SqlDataAdapter
@@ -80,7 +80,7 @@ Namespace Silos.ConveyorOutput_StockCageStockLocationName
 					' Parameters is therefore not the one attached to the command.
 					result.Parameters = result.SQLParameters
 					Try
-						Helpers.APSV.ShowDALHourGlass?.Invoke()
+						Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
 						If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 							Throw New Exception(conn.ConnectionError)
@@ -126,11 +126,11 @@ Namespace Silos.ConveyorOutput_StockCageStockLocationName
 					End If
 				End If
 				' This fires on every call that returns a truncated item, including cache hits.
-				If result.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(result)
+				If result.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(result)
 				' The caller receives a new item with its own table, never the cached MasterData.
 				Return result.ApplyLinq(ConveyorModeID)
 			Finally
-				Helpers.APSV.HideDALHourGlass?.Invoke()
+				Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 			End Try
 		End Function
 

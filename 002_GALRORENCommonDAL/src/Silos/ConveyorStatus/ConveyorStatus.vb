@@ -30,13 +30,13 @@ Namespace Silos.ConveyorStatus
 		''' should be invalidated and re-established by holding onto the <seealso cref="CacheItem.CacheItemID"/></remarks>
 		Public Function [Get]() As CacheItem
 			Dim result As New CacheItem With {
-				.ProcName = NameOf(Constants.Enums.ProcNameEnum.usp_GetConveyorStatus),
+				.ProcName = "usp_GetConveyorStatus",
 				.RootName = "ConveyorStatus",
 				.RootDisplayName = "ConveyorStatus"
 			}
 			Dim beginContext As String = Nothing
 
-			Helpers.APSV.LastActivityDateTime = Date.Now
+			Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
 			Try
 
@@ -56,9 +56,9 @@ Namespace Silos.ConveyorStatus
 					' The load time in ticks becomes the id that callers check through
 					' CacheExists.
 					result.CacheItemID = Now.Ticks
-					result.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(ProcessQueryTimeoutId.usp_GetConveyorStatus)
-					result.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(ProcessCacheExpiryMinsId.usp_GetConveyorStatus)
-					result.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(ProcessMaxRowsId.usp_GetConveyorStatus)
+					result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21927)
+					result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(21927)
+					result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(21927)
 					Dim conn As New Connection
 					Dim command As SqlClient.SqlCommand
 					Dim adapter As New SqlClient.SqlDataAdapter
@@ -66,7 +66,7 @@ Namespace Silos.ConveyorStatus
 					Dim beginDateTicks As Long = Now.Ticks
 					result.Parameters = result.SQLParameters
 					Try
-						Helpers.APSV.ShowDALHourGlass?.Invoke()
+						Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
 						If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 							Throw New Exception(conn.ConnectionError)
@@ -110,12 +110,12 @@ Namespace Silos.ConveyorStatus
 						Return result
 					End If
 				End If
-				If result.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(result)
+				If result.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(result)
 				' The cached instance itself is returned, so its MasterData is shared with every
 				' caller until it expires.
 				Return result
 			Finally
-				Helpers.APSV.HideDALHourGlass?.Invoke()
+				Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 			End Try
 		End Function
 

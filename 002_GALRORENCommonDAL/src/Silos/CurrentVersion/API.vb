@@ -44,7 +44,7 @@ Public Class API
             .RootDisplayName = "CurrentVersion"
         }
 		Dim lastExecutedDALSQL As String = Nothing
-		Helpers.APSV.LastActivityDateTime = DateTime.Now
+		Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 		Try
 			'remove expired items
 			For Each item In Me.CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
@@ -65,9 +65,9 @@ Public Class API
 				thisInstance.CacheItemID = DateTime.Now.Ticks
 				' Timeout, expiry and row cap are read on every load, so setting changes apply to
 				' the next fetch.
-				thisInstance.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(16087)
-				thisInstance.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(16087)
-				thisInstance.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(16087)
+				thisInstance.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16087)
+				thisInstance.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16087)
+				thisInstance.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16087)
 
 				Dim _dbConn As New Framework.Connection
 				Dim _cmd As SqlClient.SqlCommand
@@ -82,7 +82,7 @@ Public Class API
 
 					' Shown only when loading; the outer Finally hides it on every path, including
 					' cache hits.
-					Helpers.APSV.ShowDALHourGlass?.Invoke()
+					Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
 					'open
 					If Not _dbConn.OpenConn(Me._appDbCredentials.Server, Me._appDbCredentials.Database, Me._appDbCredentials.UserName, Me._appDbCredentials.Password) Then Throw New Exception(_dbConn.ConnectionError)
@@ -146,11 +146,11 @@ Public Class API
 			End If
 
             ' IsMaxRows stays on the cached item, so the handler also fires on cache hits.
-            If thisInstance.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(thisInstance)
+            If thisInstance.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(thisInstance)
 			Return thisInstance
 
 		Finally
-			Helpers.APSV.HideDALHourGlass?.Invoke()
+			Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 		End Try
 
 	End Function
@@ -170,7 +170,7 @@ Public Class API
 		' working variables
 		Dim lastExecutedDALSQL As String = Nothing
 
-		Helpers.APSV.LastActivityDateTime = DateTime.Now
+		Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 		Try
 			params.Add(DAL.Helpers.ParameterHelper.CreateParameter("BuildVersion", SqlDbType.Int, ParameterDirection.Input, BuildVersion))
 			params.Add(DAL.Helpers.ParameterHelper.CreateParameter("MajorVersion", SqlDbType.Int, ParameterDirection.InputOutput, MajorVersion))
@@ -183,7 +183,7 @@ Public Class API
 				.ProcType = Constants.Enums.ProcType.SAVE
 			}
 
-			Helpers.APSV.ShowDALHourGlass?.Invoke()
+			Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
 			Dim _dbConn As New Framework.Connection
 			Dim _cmd As SqlClient.SqlCommand
@@ -196,7 +196,7 @@ Public Class API
 				_cmd = New SqlClient.SqlCommand With {
 						.Connection = _dbConn.Conn,
 						.CommandType = CommandType.StoredProcedure,
-						.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(16117),
+						.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16117),
 						.CommandText = item.ProcName
 					}
 
@@ -231,7 +231,7 @@ Public Class API
 			Return item
 
 		Finally
-			Helpers.APSV.HideDALHourGlass?.Invoke()
+			Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 		End Try
 
 	End Function

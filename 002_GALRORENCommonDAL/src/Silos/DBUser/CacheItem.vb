@@ -22,7 +22,7 @@ Public Class CacheItem
     Public ReadOnly Property SQLParameters As List(Of SqlParameter)
         Get
             Return New List(Of SqlParameter) From {
-                ParameterHelper.CreateParameter("DBUserID", Data.SqlDbType.Int, Data.ParameterDirection.Input, DBUserID)
+                ParameterHelper.CreateParameter("DBUserID", SqlDbType.Int, ParameterDirection.Input, DBUserID)
             }
         End Get
     End Property

@@ -53,7 +53,7 @@ Namespace Silos.DBUser_ByUserName
             Dim CurrentCompositeUserName As String = Nothing
 
             ' Stamped on cache hits too, not only when the database is queried.
-            Helpers.APSV.LastActivityDateTime = DateTime.Now
+            Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
             Try
 
                 'remove old items
@@ -68,7 +68,7 @@ Namespace Silos.DBUser_ByUserName
                     ' A truncated result is reused only when ExactMatch agrees; a complete result
                     ' needs plain string equality.
                     If item.IsMaxRows Then
-                        If Helpers.GeneralHelpers.ExactMatch(item.CompositeUserName, CompositeUserName) = False Then Continue For
+                        If Common.Helpers.GeneralHelpers.ExactMatch(item.CompositeUserName, CompositeUserName) = False Then Continue For
                         Result = item
                         Exit For
                     Else
@@ -86,9 +86,9 @@ Namespace Silos.DBUser_ByUserName
                     ' Tick-based id; CacheExists relies on it being unique within the list.
                     Result.CacheItemID = DateTime.Now.Ticks
                     'setup params
-                    Result.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(17108)
-                    Result.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(17108)
-                    Result.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(17108)
+                    Result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(17108)
+                    Result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(17108)
+                    Result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(17108)
 
                     Dim DBConnection As New DAL.Framework.Connection
                     Dim TblCmd As SqlClient.SqlCommand
@@ -97,7 +97,7 @@ Namespace Silos.DBUser_ByUserName
                     Dim QueryStartTime As Long = DateTime.Now.Ticks
                     Result.Parameters = Result.SQLParameters
                     Try
-                        Helpers.APSV.ShowDALHourGlass?.Invoke()
+                        Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
                         If Not DBConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                             Throw New Exception(DBConnection.ConnectionError)
@@ -159,14 +159,14 @@ Namespace Silos.DBUser_ByUserName
 
                 ' Also fires for truncated items served from the cache, so the handler runs on
                 ' every such Get.
-                If Result.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(Result)
+                If Result.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(Result)
 
                 Return Result
 
             Finally
                 ' Runs on every exit, including cache hits where ShowDALHourGlass was never
                 ' invoked.
-                Helpers.APSV.HideDALHourGlass?.Invoke()
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke()
             End Try
 
         End Function

@@ -56,7 +56,7 @@ Namespace Silos.DBUser_CheckPassword
 
             Dim CompositeUserName As String = Nothing
 
-            Helpers.APSV.LastActivityDateTime = DateTime.Now
+            Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
             Try
 
                 ' InputOutput, so the procedure can return a user id that is read back after
@@ -74,7 +74,7 @@ Namespace Silos.DBUser_CheckPassword
                 }
 
                 ' Ends before any database work; the last Finalise argument marks this case.
-                If Helpers.APSV.IsWeb AndAlso WebUID Is Nothing Then
+                If Common.Helpers.APSV.IsWeb AndAlso WebUID Is Nothing Then
                     Result.Finalise(Nothing, Nothing, Nothing, Nothing, Nothing, True)  'eg in web 'no web-uid
                     Return Result
                 End If
@@ -82,19 +82,19 @@ Namespace Silos.DBUser_CheckPassword
                 ' Outside web, a missing WebUID skips the role permission check entirely.
                 If WebUID IsNot Nothing Then
 
-                    Dim cache As DAL.Framework.CacheItem = Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
+                    Dim cache As DAL.Framework.CacheItem = Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
                     If Not cache.Success Then
                         Result.Finalise(CompositeUserName, Nothing, cache.ExtendedErrorMessage, Nothing, Nothing)
                         Return Result
                     Else
                         CompositeUserName = cache.Data.Rows(0).Field(Of String)(Silos.DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
-                        cache = Helpers.APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, cache.Data.Rows(0).Field(Of Integer)(Silos.DBUser_DALSecurity.Fields.USERROLEID))
+                        cache = Common.Helpers.APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, cache.Data.Rows(0).Field(Of Integer)(Silos.DBUser_DALSecurity.Fields.USERROLEID))
                         If Not cache.Success Then
                             Result.Finalise(CompositeUserName, Nothing, cache.ExtendedErrorMessage, Nothing, Nothing)
                             Return Result
                         Else
                             ' A successful lookup with an empty table still means no permission.
-                            If Helpers.GeneralHelpers.IsEmpty(cache.Data) Then
+                            If Common.Helpers.GeneralHelpers.IsEmpty(cache.Data) Then
                                 Result.Finalise(CompositeUserName, Nothing, "The current user does not have role security permission to edit this data", Nothing, Nothing)
                                 Return Result
                             End If
@@ -104,7 +104,7 @@ Namespace Silos.DBUser_CheckPassword
                 End If
 
                 ' Shown only after the checks pass, but the outer Finally hides it on every path.
-                Helpers.APSV.ShowDALHourGlass?.Invoke()
+                Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
                 Dim DBConnection As New DAL.Framework.Connection
                 Dim SqlCmd As New SqlClient.SqlCommand
@@ -117,7 +117,7 @@ Namespace Silos.DBUser_CheckPassword
 
                     SqlCmd.Connection = DBConnection.Conn
                     SqlCmd.CommandType = CommandType.StoredProcedure
-                    SqlCmd.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(18246)
+                    SqlCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(18246)
                     SqlCmd.CommandText = Result.ProcName
 
                     SqlCmd.Parameters.AddRange(SQLParameters.ToArray)
@@ -137,8 +137,8 @@ Namespace Silos.DBUser_CheckPassword
                         Result.ReturnValue = CType(SqlCmd.Parameters("@DBUserID").Value, Integer?)  'assign top-level value so that I can use in Properties.
                     End If
 
-                    If Not Helpers.APSV.IsWeb Then
-                        Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(18246)
+                    If Not Common.Helpers.APSV.IsWeb Then
+                        Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(18246)
                     End If
 
                     Result.Finalise(CompositeUserName, QueryStartTime)
@@ -163,7 +163,7 @@ Namespace Silos.DBUser_CheckPassword
                 Return Result
 
             Finally
-                Helpers.APSV.HideDALHourGlass?.Invoke()
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke()
             End Try
 
         End Function

@@ -12,7 +12,7 @@ Public Class API
 #End Region
 
 #Region " Caching"
-    Friend Property CacheItemList As New Concurrent.BlockingCollection(Of CacheItem)
+    Friend Property CacheItemList As New Concurrent.BlockingCollection(Of Framework.CacheItem)
     Friend Property CacheName As String = "DBUser_ForcedLogOutDateTime"
     Default Public ReadOnly Property CacheExists(ByVal id As Int64) As Boolean
         Get

@@ -102,9 +102,9 @@ Namespace Silos.DBUser_SQLServerList
                         CacheItemList.Add(resultCacheItem)
                         resultCacheItem.Finalise(ErrMessage, starttick)
                     Catch ex As SqlException
-                        resultCacheItem.Finalise(ErrMessage, starttick, sqlex:=ex)
+                        resultCacheItem.Finalise(ErrMessage, starttick, sqlException:=ex)
                     Catch ex As Exception
-                        resultCacheItem.Finalise(ErrMessage, starttick, ex:=ex)
+                        resultCacheItem.Finalise(ErrMessage, starttick, exception:=ex)
                     Finally
                         conn?.CloseConn()
                         conn.Dispose()

@@ -82,9 +82,9 @@ Namespace Silos.DBUser_TwoFactorAccessCodeRequest
                     prsReturn.Finalise(ErrMessage, starttick)
 
                 Catch ex As SqlException
-                    prsReturn.Finalise(ErrMessage, starttick, sqlex:=ex)
+                    prsReturn.Finalise(ErrMessage, starttick, sqlException:=ex)
                 Catch ex As Exception
-                    prsReturn.Finalise(ErrMessage, starttick, ex:=ex)
+                    prsReturn.Finalise(ErrMessage, starttick, exception:=ex)
                 Finally
                     prsReturn.Information = _infoMessage
                     If cmdSelect.Connection IsNot Nothing Then

@@ -39,7 +39,7 @@ Public Class API
 
 #Region "Process Cache"
 
-	Friend Property CacheItemList As New Collections.Concurrent.BlockingCollection(Of CacheItem)
+	Friend Property CacheItemList As New Collections.Concurrent.BlockingCollection(Of Framework.CacheItem)
 
 	Friend Property CacheName As String = "DBUser_ValidateCode"
 

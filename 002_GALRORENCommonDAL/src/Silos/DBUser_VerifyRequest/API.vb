@@ -26,7 +26,7 @@ Namespace Silos.DBUser_VerifyRequest
         Public Function Execute(Optional ByVal DBUserID As Integer? = Nothing) As ProcResult
             Dim sParams As New List(Of SqlParameter)
             Dim ErrorMessage As String = Nothing
-            Helpers.APSV.LastActivityDateTime = DateTime.Now
+            Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
             Try
                 sParams.Add(DAL.Helpers.ParameterHelper.CreateParameter("DBUserID", SqlDbType.Int, ParameterDirection.Input, DBUserID))
@@ -38,7 +38,7 @@ Namespace Silos.DBUser_VerifyRequest
                     .ProcType = Constants.Enums.ProcType.PROCESS
                 }
 
-                Helpers.APSV.ShowDALHourGlass?.Invoke()
+                Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
                 Dim conn = New Connection
                 Dim cmd = New SqlCommand
@@ -52,7 +52,7 @@ Namespace Silos.DBUser_VerifyRequest
 
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(21276)
+                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21276)
                     cmd.CommandText = oProcResult.ProcName
                     cmd.Parameters.AddRange(sParams.ToArray())
                     _infoMessage = New StringBuilder
@@ -61,8 +61,8 @@ Namespace Silos.DBUser_VerifyRequest
 
                     ' Reached only after the procedure succeeds, so the desktop cache timestamp is
                     ' not refreshed on failure.
-                    If Not Helpers.APSV.IsWeb Then
-                        Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(21276)
+                    If Not Common.Helpers.APSV.IsWeb Then
+                        Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(21276)
                     End If
 
                     oProcResult.Finalise(ErrorMessage, StartTicks)
@@ -96,7 +96,7 @@ Namespace Silos.DBUser_VerifyRequest
 
             Finally
                 ' The outer Finally hides the indicator even if building the parameters throws.
-                Helpers.APSV.HideDALHourGlass?.Invoke()
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke()
             End Try
         End Function
 

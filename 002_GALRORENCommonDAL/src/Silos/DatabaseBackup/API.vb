@@ -45,7 +45,7 @@ Public Class API
 		Dim lastExecutedDALSQL As String = Nothing
 
 
-		Helpers.APSV.LastActivityDateTime = DateTime.Now
+		Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 		Try
 			params.Add(DAL.Helpers.ParameterHelper.CreateParameter("DatabaseBackupFileName", SqlDbType.VarChar, ParameterDirection.Input, DatabaseBackupFileName))
 
@@ -56,7 +56,7 @@ Public Class API
 				.ProcType = Constants.Enums.ProcType.PROCESS
 			}
 
-            Helpers.APSV.ShowDALHourGlass?.Invoke()
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
 			Dim _dbConn As New Framework.Connection
 			' Created before the Try so the Finally block can test its Connection.
@@ -70,7 +70,7 @@ Public Class API
 				With _cmd
 					.Connection = _dbConn.Conn
 					.CommandType = CommandType.StoredProcedure
-					.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(16046)
+					.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16046)
 					.CommandText = item.ProcName
 
 					'add input parameters
@@ -87,7 +87,7 @@ Public Class API
 				End With
 
                 ' Only reached when the procedure completed without throwing.
-                If Helpers.APSV.IsWeb = False Then Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(16046)
+                If Common.Helpers.APSV.IsWeb = False Then Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(16046)
 
 				item.Finalise(lastExecutedDALSQL, startTicks, Nothing, Nothing, Nothing, False)
 
@@ -110,7 +110,7 @@ Public Class API
 			Return item
 
 		Finally
-            Helpers.APSV.HideDALHourGlass?.Invoke()
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 		End Try
 
 	End Function

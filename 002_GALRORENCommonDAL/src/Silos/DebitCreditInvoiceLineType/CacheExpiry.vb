@@ -10,14 +10,14 @@ Namespace Silos.DebitCreditInvoiceLineType
     ''' </summary>
     Public Shared Sub ExpireSaveRelatedCache()
       'CacheExpiryCode - Managed by Generator
-      Helpers.APSV.DataLayer.ClientInvoiceCreditLine.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.ClientInvoiceCreditLine_List.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.ClientInvoiceDebitLine.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.ClientInvoiceDebitLine_List.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.ClientInvoiceSummaryLine_FullList.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.DebitCreditInvoiceLineType.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_List.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_SimpleList.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.ClientInvoiceCreditLine.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.ClientInvoiceCreditLine_List.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.ClientInvoiceDebitLine.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.ClientInvoiceDebitLine_List.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.ClientInvoiceSummaryLine_FullList.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_List.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_SimpleList.CacheItemList.Clear()
     End Sub
 
     ''' <summary>
@@ -26,14 +26,14 @@ Namespace Silos.DebitCreditInvoiceLineType
     ''' </summary>
     Public Shared Sub ExpireDeleteRelatedCache()
       'CacheExpiryCode - Managed by Generator
-      Helpers.APSV.DataLayer.ClientInvoiceCreditLine.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.ClientInvoiceCreditLine_List.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.ClientInvoiceDebitLine.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.ClientInvoiceDebitLine_List.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.ClientInvoiceSummaryLine_FullList.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.DebitCreditInvoiceLineType.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_List.CacheItemList.Clear()
-      Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_SimpleList.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.ClientInvoiceCreditLine.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.ClientInvoiceCreditLine_List.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.ClientInvoiceDebitLine.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.ClientInvoiceDebitLine_List.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.ClientInvoiceSummaryLine_FullList.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_List.CacheItemList.Clear()
+      Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_SimpleList.CacheItemList.Clear()
     End Sub
 
   End Class

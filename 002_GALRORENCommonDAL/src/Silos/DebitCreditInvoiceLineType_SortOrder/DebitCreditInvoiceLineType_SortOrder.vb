@@ -97,9 +97,9 @@ Namespace Silos.DebitCreditInvoiceLineType_SortOrder
                 Catch sqL_Err As SqlClient.SqlException
                     ' SqlException must stay ahead of the general Exception catch, or it would
                     ' never be reached.
-                    result.Finalise(ErrorMessage, startTicks, sql_Err:=sqL_Err)
+                    result.Finalise(ErrorMessage, startTicks, sqlException:=sqL_Err)
                 Catch ex As Exception
-                    result.Finalise(ErrorMessage, startTicks, ex:=ex)
+                    result.Finalise(ErrorMessage, startTicks, exception:=ex)
                 Finally
                     ' Regardless of results - 
                     ' expire the cache instances for those

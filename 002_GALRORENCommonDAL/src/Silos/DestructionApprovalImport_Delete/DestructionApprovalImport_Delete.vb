@@ -92,9 +92,9 @@ Namespace Silos.DestructionApprovalImport_Delete
                 Catch sqL_Err As SqlClient.SqlException
                     ' The more specific SqlException is caught first, so SQL errors are finalised
                     ' with their own details.
-                    result.Finalise(ErrorMessage, startTicks, sql_Err:=sqL_Err)
+                    result.Finalise(ErrorMessage, startTicks, sqlException:=sqL_Err)
                 Catch ex As Exception
-                    result.Finalise(ErrorMessage, startTicks, ex:=ex)
+                    result.Finalise(ErrorMessage, startTicks, exception:=ex)
                 Finally
                     ' copy info message from proc execution
                     result.Information = _infoMessage

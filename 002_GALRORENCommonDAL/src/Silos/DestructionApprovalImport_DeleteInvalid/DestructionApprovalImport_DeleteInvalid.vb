@@ -92,11 +92,11 @@ Namespace Silos.DestructionApprovalImport_DeleteInvalid
                     result.Finalise(ErrorMessage, startTicks)
 
                 Catch sqL_Err As SqlClient.SqlException
-                    result.Finalise(ErrorMessage, startTicks, sql_Err:=sqL_Err)
+                    result.Finalise(ErrorMessage, startTicks, sqlException:=sqL_Err)
                 Catch ex As Exception
                     ' Errors end up in the result, so callers must check it rather than wait for
                     ' an exception.
-                    result.Finalise(ErrorMessage, startTicks, ex:=ex)
+                    result.Finalise(ErrorMessage, startTicks, exception:=ex)
                 Finally
                     ' copy info message from proc execution
                     result.Information = _infoMessage

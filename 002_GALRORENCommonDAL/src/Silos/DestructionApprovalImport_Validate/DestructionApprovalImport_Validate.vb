@@ -91,11 +91,11 @@ Namespace Silos.DestructionApprovalImport_Validate
                     result.Finalise(ErrorMessage, startTicks)
 
                 Catch sqL_Err As SqlClient.SqlException
-                    result.Finalise(ErrorMessage, startTicks, sql_Err:=sqL_Err)
+                    result.Finalise(ErrorMessage, startTicks, sqlException:=sqL_Err)
                 Catch ex As Exception
                     ' Non-SQL errors land here. The caller reads them from the result, since
                     ' nothing is rethrown.
-                    result.Finalise(ErrorMessage, startTicks, ex:=ex)
+                    result.Finalise(ErrorMessage, startTicks, exception:=ex)
                 Finally
                     ' copy info message from proc execution
                     result.Information = _infoMessage

@@ -64,12 +64,12 @@ Public Class API
                     If Not Common.Helpers.APSV.IsWeb Then
                         Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(22568)
                     End If
-                    oProcResult.Finalise(errorMessage:=errorMessage, AppStart:=AppStart)
+                    oProcResult.Finalise(errorMessage:=errorMessage, startTimer:=AppStart)
 
                 Catch SQLex As SqlClient.SqlException
-                    oProcResult.Finalise(errorMessage:=errorMessage, AppStart:=AppStart, sqlException:=SQLex)
+                    oProcResult.Finalise(errorMessage:=errorMessage, startTimer:=AppStart, sqlException:=SQLex)
                 Catch AppEx As Exception
-                    oProcResult.Finalise(errorMessage:=errorMessage, AppStart:=AppStart, ex:=AppEx)
+                    oProcResult.Finalise(errorMessage:=errorMessage, startTimer:=AppStart, exception:=AppEx)
                 Finally
                     ' Set in Finally so server messages collected so far are returned on failure
                     ' as well as success.

@@ -67,7 +67,7 @@ Public Class API
                 Else
                     cmd.Connection = con.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(cacheExpiresID:=19245)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19245)
 
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(procParams.ToArray)
@@ -81,18 +81,18 @@ Public Class API
                     ' The web cache expiry is recorded only outside the web host, and only after
                     ' the procedure ran without throwing.
                     If APSV.IsWeb = False Then
-                        APSV.DataLayer.DBWebCacheExpiry.Save(cacheExpiresID:=19245)
+                        APSV.DataLayer.DBWebCacheExpiry.Save(19245)
                     End If
 
                     ' errorMessage is never set in this method, so failures reach Finalise only
                     ' through the exception arguments.
-                    procResult.Finalise(errMsg:=errorMessage, readerStartTime:=procStart)
+                    procResult.Finalise(errorMessage:=errorMessage, startTimer:=procStart)
                 End If
 
             Catch ex As SqlException
-                procResult.Finalise(errMsg:=errorMessage, readerStartTime:=procStart, sqlEx:=ex)
+                procResult.Finalise(errorMessage:=errorMessage, startTimer:=procStart, sqlException:=ex)
             Catch ex As Exception
-                procResult.Finalise(errMsg:=errorMessage, readerStartTime:=procStart, generalEx:=ex)
+                procResult.Finalise(errorMessage:=errorMessage, startTimer:=procStart, exception:=ex)
             Finally
                 procResult.Information = _infoMessage
                 ' Detached before closing so this handler does not stay attached to the

@@ -59,9 +59,9 @@ Public Class API
       If returnValue.MasterData Is Nothing Then
 
         returnValue.CacheItemID = Date.Now.Ticks
-        returnValue.QueryTimeout = DataLayer.GetQueryTimeout(RootEntities.eDispatchLoadStatus)
-        returnValue.CacheExpiryMins = DataLayer.GetCacheExpiryMins(RootEntities.eDispatchLoadStatus)
-        returnValue.MaxRows = DataLayer.GetMaxRows(RootEntities.eDispatchLoadStatus)
+        returnValue.QueryTimeout = DataLayer.GetQueryTimeout(20641)
+        returnValue.CacheExpiryMins = DataLayer.GetCacheExpiryMins(20641)
+        returnValue.MaxRows = DataLayer.GetMaxRows(20641)
 
         Dim conn As Connection = New Connection
         Dim cmd As Microsoft.Data.SqlClient.SqlCommand

@@ -68,7 +68,7 @@ Public Class API
                 With command
                     .Connection = conn.Conn
                     .CommandType = CommandType.StoredProcedure
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.ProcedureTimeout.usp_ProcessDispatchLoad_Cancel)
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20630)
 
                     .CommandText = result.ProcName
                     .Parameters.AddRange(sqlParameters.ToArray)

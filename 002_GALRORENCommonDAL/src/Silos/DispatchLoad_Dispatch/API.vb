@@ -63,7 +63,7 @@ Public Class API
                 With command
                     .Connection = conn.Conn
                     .CommandType = CommandType.StoredProcedure
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.ProcedureTimeout.usp_ProcessDispatchLoad_Dispatch)
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20633)
 
                     .CommandText = result.ProcName
                     .Parameters.AddRange(sqlParameters.ToArray)
@@ -77,7 +77,7 @@ Public Class API
 
                     ' Reached only when ExecuteNonQuery did not throw, and only when not running
                     ' as web. A failed dispatch never calls DBWebCacheExpiry.Save.
-                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(Constants.ProcedureTimeout.usp_ProcessDispatchLoad_Dispatch)
+                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(20633)
                     result.Finalise(errorMessage, start, Nothing, Nothing, Nothing, False)
 
                 End With

@@ -69,9 +69,9 @@ Public Class API
                 ' The ID is the current tick count, so it is unique only while no two loads start
                 ' in the same tick.
                 cacheItem.CacheItemID = Date.Now.Ticks
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout((AppTransactionType.DispatchOrder_Get))
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins((AppTransactionType.DispatchOrder_Get))
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows((AppTransactionType.DispatchOrder_Get))
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16402)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16402)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16402)
 
                 Dim dbConn As New Connection()
                 Dim sqlComm As SqlClient.SqlCommand
@@ -114,9 +114,9 @@ Public Class API
                     cacheItem.Finalise(ErrorLoc, StartTicks)
 
                 Catch se As SqlClient.SqlException
-                    cacheItem.Finalise(ErrorLoc, StartTicks, sEx:=se)
+                    cacheItem.Finalise(ErrorLoc, StartTicks, sqlException:=se)
                 Catch ex As Exception
-                    cacheItem.Finalise(ErrorLoc, StartTicks, ex:=ex)
+                    cacheItem.Finalise(ErrorLoc, StartTicks, exception:=ex)
                 Finally
                     If dbConn IsNot Nothing Then
                         dbConn.CloseConn()
@@ -190,7 +190,7 @@ Public Class API
                 If dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                     Throw New Exception(dbConn.ConnectionError)
                 End If
-                sqlComm = New SqlClient.SqlCommand With {.Connection = dbConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout((AppTransactionType.DispatchOrder_Save)), .CommandText = procResult.ProcName}
+                sqlComm = New SqlClient.SqlCommand With {.Connection = dbConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16403), .CommandText = procResult.ProcName}
                 sqlComm.Parameters.AddRange(parameters.ToArray())
                 sqlComm.ExecuteNonQuery()
 
@@ -204,15 +204,15 @@ Public Class API
 
                 ' Only non-web callers record the web cache expiry for this save.
                 If Not APSV.IsWeb Then
-                    APSV.DataLayer.DBWebCacheExpiry.Save((AppTransactionType.DispatchOrder_Save))
+                    APSV.DataLayer.DBWebCacheExpiry.Save(16403)
                 End If
 
                 procResult.Finalise(ErrorLoc, StartTicks)
 
             Catch se As SqlClient.SqlException
-                procResult.Finalise(ErrorLoc, StartTicks, sEx:=se)
+                procResult.Finalise(ErrorLoc, StartTicks, sqlException:=se)
             Catch ex As Exception
-                procResult.Finalise(ErrorLoc, StartTicks, ex:=ex)
+                procResult.Finalise(ErrorLoc, StartTicks, exception:=ex)
             Finally
                 ' In Finally so related cache is cleared even when the save fails.
                 CacheExpiry.ExpireSaveRelatedCache()

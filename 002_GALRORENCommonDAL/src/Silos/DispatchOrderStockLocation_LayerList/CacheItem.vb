@@ -24,8 +24,8 @@ Namespace Silos.DispatchOrderStockLocation_LayerList
     Public Overloads ReadOnly Property SQLParameters As List(Of Microsoft.Data.SqlClient.SqlParameter)
       Get
         SQLParameters = New List(Of Microsoft.Data.SqlClient.SqlParameter) From {
-          Helpers.ParameterHelper.CreateParameter("DispatchOrderID", Data.SqlDbType.Int, Data.ParameterDirection.Input, DispatchOrderID),
-          Helpers.ParameterHelper.CreateParameter("StockCageStockLocationName", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, StockCageStockLocationName)
+          Helpers.ParameterHelper.CreateParameter("DispatchOrderID", SqlDbType.Int, ParameterDirection.Input, DispatchOrderID),
+          Helpers.ParameterHelper.CreateParameter("StockCageStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, StockCageStockLocationName)
         }
       End Get
     End Property

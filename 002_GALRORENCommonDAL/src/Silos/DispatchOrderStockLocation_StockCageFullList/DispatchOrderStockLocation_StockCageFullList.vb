@@ -166,9 +166,9 @@ Public Class API
                         item.Finalise(connectionName, startTimeTicks)
                     End If
                 Catch ex As SqlException
-                    item.Finalise(connectionName, startTimeTicks, exSql:=ex)
+                    item.Finalise(connectionName, startTimeTicks, sqlException:=ex)
                 Catch ex As Exception
-                    item.Finalise(connectionName, startTimeTicks, ex:=ex)
+                    item.Finalise(connectionName, startTimeTicks, exception:=ex)
                 Finally
                     conn?.CloseConn()
                     ' CloseConn runs before Dispose so the connection is released even if opening

@@ -97,7 +97,7 @@ Public Class API
                 ' the command.
                 item.Parameters = item.SQLParameters
                 Try
-                    Dim hourGlassEventRaiser As Action = APSV.ShowDALHourGlass
+                    Dim hourGlassEventRaiser As APSV.ShowDALHourGlassDelegate = APSV.ShowDALHourGlass
                     If Not hourGlassEventRaiser Is Nothing Then hourGlassEventRaiser()
 
                     If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbConnection.ConnectionError)
@@ -145,7 +145,7 @@ Public Class API
             ' Reused truncated entries also raise the handler, so every call that returns partial
             ' data notifies.
             If item.IsMaxRows Then
-                Dim maxRowsHandler As Action(Of CacheItem) = APSV.HandleDALIsMaxRows
+                Dim maxRowsHandler As APSV.HandleDALIsMaxRowsDelegate = APSV.HandleDALIsMaxRows
                 If Not maxRowsHandler Is Nothing Then maxRowsHandler(item)
             End If
 
@@ -154,7 +154,7 @@ Public Class API
         Finally
             ' Runs on cache hits and early returns too, so the hide event can fire without a
             ' matching show.
-            Dim hourGlassEventRaiser As Action = APSV.HideDALHourGlass
+            Dim hourGlassEventRaiser As APSV.HideDALHourGlassDelegate = APSV.HideDALHourGlass
             If Not hourGlassEventRaiser Is Nothing Then hourGlassEventRaiser()
         End Try
     End Function

@@ -83,7 +83,7 @@ Public Class API
 
             ' Shown only after the permission checks pass. The outer Finally hides it on every
             ' path.
-            Dim hourGlassEventRaiser As Action = APSV.ShowDALHourGlass
+            Dim hourGlassEventRaiser As APSV.ShowDALHourGlassDelegate = APSV.ShowDALHourGlass
             If Not hourGlassEventRaiser Is Nothing Then hourGlassEventRaiser()
             Dim dbConnection As New Connection
             Dim command As New SqlCommand
@@ -120,7 +120,7 @@ Public Class API
             Return procResult
 
         Finally
-            Dim hourGlassEventRaiser As Action = APSV.HideDALHourGlass
+            Dim hourGlassEventRaiser As APSV.HideDALHourGlassDelegate = APSV.HideDALHourGlass
             If Not hourGlassEventRaiser Is Nothing Then hourGlassEventRaiser()
         End Try
     End Function

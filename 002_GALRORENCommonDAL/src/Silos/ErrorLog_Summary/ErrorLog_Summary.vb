@@ -72,7 +72,7 @@ Namespace Silos.ErrorLog_Summary
 
             Dim RowCountString As String = Nothing
 
-            Helpers.APSV.LastActivityDateTime = DateTime.Now
+            Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
             Try
 
@@ -93,9 +93,9 @@ Namespace Silos.ErrorLog_Summary
                 If ob.MasterData Is Nothing Then
                     Dim dt As New DataTable
                     ob.CacheItemID = DateTime.Now.Ticks
-                    ob.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(Framework.CacheNames.ErrorLog_Summary)
-                    ob.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(Framework.CacheNames.ErrorLog_Summary)
-                    ob.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(Framework.CacheNames.ErrorLog_Summary)
+                    ob.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16096)
+                    ob.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16096)
+                    ob.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16096)
                     Dim Conn As New DAL.Framework.Connection
                     Dim Cmd As SqlClient.SqlCommand
                     Dim Adap As New SqlClient.SqlDataAdapter
@@ -105,7 +105,7 @@ Namespace Silos.ErrorLog_Summary
 
                     Try
 
-                        Helpers.APSV.ShowDALHourGlass?.Invoke
+                        Common.Helpers.APSV.ShowDALHourGlass?.Invoke
 
                         If Conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                             Throw New Exception(Conn.ConnectionError)
@@ -159,13 +159,13 @@ Namespace Silos.ErrorLog_Summary
 
                 ' Fires for cached hits as well as fresh loads, so the host hears about a
                 ' truncated result each time it is served.
-                If ob.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(ob)
+                If ob.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(ob)
 
                 Return ob
             Finally
 
                 ' Runs even for cache hits, where ShowDALHourGlass was never called.
-                Helpers.APSV.HideDALHourGlass?.Invoke
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke
 
             End Try
 

@@ -151,14 +151,14 @@ Namespace Silos.ErrorType
                 ' any ID through ApplyLinq.
                 For Each item In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime) 'latest cache item retrieved - so we can get most recent set of parameters 
                     If item.IsMaxRows Then
-                        If Not Helpers.GeneralHelpers.ExactMatch(item.ErrorTypeID, ErrorTypeID) Then
+                        If Not Common.Helpers.GeneralHelpers.ExactMatch(item.ErrorTypeID, ErrorTypeID) Then
                             Continue For
                         Else
                             ob = item
                             Exit For
                         End If
                     Else
-                        If item.ErrorTypeID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(item.ErrorTypeID, ErrorTypeID) Then
+                        If item.ErrorTypeID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.ErrorTypeID, ErrorTypeID) Then
                             ob = item
                             Exit For
                         End If
@@ -170,9 +170,9 @@ Namespace Silos.ErrorType
                 If ob.MasterData Is Nothing Then
                     Dim dt As New DataTable
                     ob.CacheItemID = DateTime.Now.Ticks
-                    ob.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(Framework.CacheNames.ErrorType)
-                    ob.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(Framework.CacheNames.ErrorType)
-                    ob.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(Framework.CacheNames.ErrorType)
+                    ob.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16097)
+                    ob.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16097)
+                    ob.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16097)
                     Dim Conn As New DAL.Framework.Connection
                     Dim Cmd As SqlClient.SqlCommand
                     Dim Adap As New SqlClient.SqlDataAdapter
@@ -182,7 +182,7 @@ Namespace Silos.ErrorType
 
                     Try
 
-                        Helpers.APSV.ShowDALHourGlass?.Invoke
+                        Common.Helpers.APSV.ShowDALHourGlass?.Invoke
 
                         If Conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                             Throw New Exception(Conn.ConnectionError)
@@ -233,14 +233,14 @@ Namespace Silos.ErrorType
 
                 End If
 
-                If ob.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(ob)
+                If ob.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(ob)
 
                 ' On success callers get a filtered copy, never the cached item itself.
                 Return ob.ApplyLinq(ErrorTypeID)
             Finally
 
                 ' Runs even for cache hits, where ShowDALHourGlass was never called.
-                Helpers.APSV.HideDALHourGlass?.Invoke
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke
 
             End Try
 

@@ -148,7 +148,7 @@ Public Class API
                     cacheEntry.Finalise(errorMessage, queryTime, sqlException:=ex)
                 Catch ex As Exception
                     'Handle .NET Error.
-                    cacheEntry.Finalise(errorMessage, queryTime, dotNetException:=ex)
+                    cacheEntry.Finalise(errorMessage, queryTime, exception:=ex)
                 Finally
                     'Clean up
                     If cnQuery IsNot Nothing Then
@@ -259,7 +259,7 @@ Public Class API
                 dalResult.Finalise(errorMessage, queryTime, sqlException:=ex)
             Catch ex As Exception
                 'Handle .NET Error.
-                dalResult.Finalise(errorMessage, queryTime, dotNetException:=ex)
+                dalResult.Finalise(errorMessage, queryTime, exception:=ex)
             Finally
                 ' Runs in Finally, so the schedule-job cache is cleared even when the save fails.
                 ' Only that cache is cleared, and this class's own cached entries stay until they

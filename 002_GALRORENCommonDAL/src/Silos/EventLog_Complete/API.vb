@@ -107,7 +107,7 @@ Public Class API
                 dalResult.Finalise(errorMessage, queryTime, sqlException:=ex)
             Catch ex As Exception
                 'Handle .NET Error.
-                dalResult.Finalise(errorMessage, queryTime, dotNetException:=ex)
+                dalResult.Finalise(errorMessage, queryTime, exception:=ex)
             Finally
                 ' Assigned in Finally so messages collected before a failure stay with the error.
                 dalResult.Information = _infoMessage

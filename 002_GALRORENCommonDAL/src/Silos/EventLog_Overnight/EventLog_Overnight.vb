@@ -35,11 +35,11 @@ Namespace Silos.EventLog_Overnight
             'creating instances and fill with defaults
             Dim ProcParams As New List(Of SqlParameter)
             Dim DataCacheID As String = Nothing
-            Helpers.APSV.LastActivityDateTime = DateTime.Now
+            Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
             Try
                 Dim pr As New ProcResult() With {.ProcName = "usp_System_ProcessEventLog_Overnight", .RootName = "EventLog_Overnight", .Parameters = ProcParams, .ProcType = Constants.Enums.ProcType.PROCESS}
                 'open database connection and run the procedure
-                Helpers.APSV.ShowDALHourGlass?.Invoke()
+                Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
                 Dim conn As New Connection
                 Dim sqlComm As New SqlCommand
                 Dim StartTicks As Long = DateTime.Now.Ticks
@@ -52,7 +52,7 @@ Namespace Silos.EventLog_Overnight
                             .CommandType = CommandType.StoredProcedure
                             ' An explicit override, including zero (no limit for SqlCommand),
                             ' replaces the configured timeout for this procedure.
-                            .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Helpers.APSV.DataLayer.GetQueryTimeout(20098))
+                            .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Common.Helpers.APSV.DataLayer.GetQueryTimeout(20098))
                             .CommandText = pr.ProcName
                             .Parameters.AddRange(ProcParams.ToArray)
                             ' A new buffer for each run keeps earlier messages out of this result.
@@ -88,7 +88,7 @@ Namespace Silos.EventLog_Overnight
                 Return pr
             Finally
                 ' Hides the hourglass on every path, including when building the result throws.
-                Helpers.APSV.HideDALHourGlass?.Invoke()
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke()
             End Try
         End Function
 
@@ -104,7 +104,7 @@ Namespace Silos.EventLog_Overnight
         ''' Clears the shared schedule job list, which affects every caller that reads it.
         ''' </summary>
         Public Shared Sub ExpireProcessRelatedCache()
-            Helpers.APSV.DataLayer.DBScheduleJob.CacheItemList.Clear()
+            Common.Helpers.APSV.DataLayer.DBScheduleJob.CacheItemList.Clear()
         End Sub
     End Class
 

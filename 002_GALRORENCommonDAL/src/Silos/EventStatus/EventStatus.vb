@@ -33,7 +33,7 @@ Namespace Silos.EventStatus
             'create cache item and store variables
             Dim ci As New CacheItem(EventStatusID, IsNotAllPending) With {.ProcName = "usp_System_GetEventStatus", .RootName = "EventStatus", .RootDisplayName = "EventStatus"}
             Dim DataCacheID As String = Nothing
-            Helpers.APSV.LastActivityDateTime = DateTime.Now
+            Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
             Try
                 'expire cache
@@ -49,12 +49,12 @@ Namespace Silos.EventStatus
                     If cache.IsMaxRows Then
 
                         'MaxRows data can only be used under the same conditions
-                        If Helpers.GeneralHelpers.ExactMatch(cache.EventStatusID, EventStatusID) AndAlso Helpers.GeneralHelpers.ExactMatch(cache.IsNotAllPending, IsNotAllPending) Then
+                        If Common.Helpers.GeneralHelpers.ExactMatch(cache.EventStatusID, EventStatusID) AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cache.IsNotAllPending, IsNotAllPending) Then
                             ci = cache
                             Exit For
                         End If
 
-                    ElseIf Not cache.EventStatusID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cache.EventStatusID, EventStatusID) Then
+                    ElseIf Not cache.EventStatusID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cache.EventStatusID, EventStatusID) Then
 
                         ' A full table serves the request when its own filters are the same or
                         ' looser. For example, a table of all statuses with the flag off can
@@ -73,9 +73,9 @@ Namespace Silos.EventStatus
 
                     'assign other variable values
                     ci.CacheItemID = DateTime.Now.Ticks
-                    ci.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(16100)
-                    ci.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(16100)
-                    ci.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(16100)
+                    ci.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16100)
+                    ci.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16100)
+                    ci.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16100)
 
                     'open database connection and fill dataset
                     Dim conn As New Connection
@@ -85,7 +85,7 @@ Namespace Silos.EventStatus
                     Dim StartTicks As Long = DateTime.Now.Ticks
                     ci.Parameters = ci.SQLParameters
                     Try
-                        Helpers.APSV.ShowDALHourGlass?.Invoke()
+                        Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
                         If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                             Throw New Exception(conn.ConnectionError)
                         Else
@@ -125,13 +125,13 @@ Namespace Silos.EventStatus
 
                 ' The handler hears about truncated data whether it came from the cache or a fresh
                 ' load.
-                If ci.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(ci)
+                If ci.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(ci)
                 ' The caller always gets a new item with its own table, so changes to the result
                 ' leave the cached data intact.
                 Return ci.ApplyLinq(EventStatusID, IsNotAllPending)
 
             Finally
-                Helpers.APSV.HideDALHourGlass?.Invoke()
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke()
             End Try
         End Function
 

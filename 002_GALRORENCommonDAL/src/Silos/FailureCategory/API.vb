@@ -76,9 +76,9 @@ Public Class API
         ' Two loads in the same tick get the same ID, and CacheExists then reports False for it.
         returnValue.CacheItemID = Date.Now.Ticks
         ' Timeout, expiry and row cap all come from the FailureCategoryByID view settings.
-        returnValue.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.Helpers.DBWebCacheExpiry.eView.FailureCategoryByID)
-        returnValue.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.Helpers.DBWebCacheExpiry.eView.FailureCategoryByID)
-        returnValue.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(GALROREN.Common.Helpers.DBWebCacheExpiry.eView.FailureCategoryByID)
+        returnValue.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17077)
+        returnValue.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(17077)
+        returnValue.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(17077)
 
         Dim connection As New GALROREN.Common.DAL.Framework.Connection
         Dim command As Microsoft.Data.SqlClient.SqlCommand
@@ -213,7 +213,7 @@ Public Class API
       command = New Microsoft.Data.SqlClient.SqlCommand
             command.Connection = connection.Conn
             command.CommandType = CommandType.StoredProcedure
-            command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.Helpers.DBWebCacheExpiry.eView.FailureCategoryList)
+            command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17081)
       command.CommandText = returnValue.ProcName
             command.Parameters.AddRange(params.ToArray)
             command.ExecuteNonQuery()
@@ -228,7 +228,7 @@ Public Class API
 
             ' Only non-web processes record the FailureCategoryList view change in
             ' DBWebCacheExpiry.
-            If Not GALROREN.Common.Helpers.APSV.IsWeb Then GALROREN.Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(GALROREN.Common.Helpers.DBWebCacheExpiry.eView.FailureCategoryList)
+            If Not GALROREN.Common.Helpers.APSV.IsWeb Then GALROREN.Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(17081)
 
             returnValue.Finalise(stackTrace, startTicks)
 
@@ -285,12 +285,12 @@ Public Class API
             command.CommandType = CommandType.StoredProcedure
             ' Delete takes its timeout from the FailureCategory view, while Save uses
             ' FailureCategoryList.
-            command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.Helpers.DBWebCacheExpiry.eView.FailureCategory)
+            command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17075)
       command.CommandText = returnValue.ProcName
             command.Parameters.AddRange(params.ToArray)
             command.ExecuteNonQuery()
 
-            If Not GALROREN.Common.Helpers.APSV.IsWeb Then GALROREN.Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(GALROREN.Common.Helpers.DBWebCacheExpiry.eView.FailureCategory)
+            If Not GALROREN.Common.Helpers.APSV.IsWeb Then GALROREN.Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(17075)
 
             returnValue.Finalise(stackTrace, startTicks)
 

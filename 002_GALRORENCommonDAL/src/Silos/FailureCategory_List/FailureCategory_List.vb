@@ -11,39 +11,8 @@ Namespace Silos.FailureCategory_List
 ''' Cache entry for the failure category list. FailureCategoryID, IsActive, ServiceItemTypeID and
 ''' DBSearchText are all sent to the stored procedure.
 ''' </summary>
-Public Class CacheItem
+Partial Public Class CacheItem
     Inherits GALROREN.Common.DAL.Framework.CacheItem
-    Public Property FailureCategoryID As Nullable(Of Integer)
-    Public Property IsActive As Boolean
-    Public Property ServiceItemTypeID As Nullable(Of Integer)
-    Public Property DBSearchText As String
-    ''' <summary>
-    ''' A new list is built on each read, so this order is the order in which parameters are added
-    ''' to the command.
-    ''' </summary>
-    Public ReadOnly Property SQLParameters() As List(Of SqlClient.SqlParameter)
-        Get
-            Return New List(Of SqlClient.SqlParameter) From {ParameterHelper.CreateParameter("FailureCategoryID", SqlDbType.Int, ParameterDirection.Input, FailureCategoryID), _
-           ParameterHelper.CreateParameter("IsActive", SqlDbType.Bit, ParameterDirection.Input, IsActive), _
-           ParameterHelper.CreateParameter("ServiceItemTypeID", SqlDbType.Int, ParameterDirection.Input, ServiceItemTypeID), _
-           ParameterHelper.CreateParameter("DBSearchText", SqlDbType.VarChar, ParameterDirection.Input, DBSearchText)}
-        End Get
-    End Property
-    Public ReadOnly Property LinqParameters() As List(Of SqlClient.SqlParameter)
-        Get
-            Dim Params As New List(Of SqlClient.SqlParameter)
-            Params.AddRange(SQLParameters)
-            Return Params
-        End Get
-    End Property
-    Public Sub New()
-    End Sub
-    Public Sub New(FailureCategoryID As Nullable(Of Integer), IsActive As Boolean, ServiceItemTypeID As Nullable(Of Integer), DBSearchText As String)
-        Me.FailureCategoryID = FailureCategoryID
-        Me.IsActive = IsActive
-        Me.ServiceItemTypeID = ServiceItemTypeID
-        Me.DBSearchText = DBSearchText
-    End Sub
     ''' <summary>
     ''' Returns a new item holding its own copy of the matching rows, so callers never share the
     ''' cached table. DBSearchText is carried over but is not used to filter rows.

@@ -144,7 +144,7 @@ Namespace Silos.ForeignAssetStatus
 					Catch ex As SqlException
 						item.Finalise(errMsg, totalStart, sqlexception:=ex)
 					Catch ex As Exception
-						item.Finalise(errMsg, totalStart, genericexception:=ex)
+						item.Finalise(errMsg, totalStart, exception:=ex)
 					Finally
 						dbConn?.CloseConn()
 						dbConn.Dispose()

@@ -137,7 +137,7 @@ Public Class API
                 Catch ex As SqlException
                     cachedItem.Finalise(transactionId, id, sqlException:=ex)
                 Catch ex As Exception
-                    cachedItem.Finalise(transactionId, id, systemException:=ex)
+                    cachedItem.Finalise(transactionId, id, exception:=ex)
                 Finally
                     If connection IsNot Nothing Then
                         connection.CloseConn()
@@ -226,7 +226,7 @@ Public Class API
             Catch ex As SqlException
                 procResult.Finalise(transactionId, id, sqlException:=ex)
             Catch ex As Exception
-                procResult.Finalise(transactionId, id, systemException:=ex)
+                procResult.Finalise(transactionId, id, exception:=ex)
             Finally
                 ' This sits in Finally, so related caches are cleared even when the save fails.
                 CacheExpiry.ExpireSaveRelatedCache()
@@ -285,7 +285,7 @@ Public Class API
             Catch ex As SqlException
                 procResult.Finalise(transactionId, id, sqlException:=ex)
             Catch ex As Exception
-                procResult.Finalise(transactionId, id, systemException:=ex)
+                procResult.Finalise(transactionId, id, exception:=ex)
             Finally
                 ' This sits in Finally, so related caches are cleared even when the delete fails.
                 CacheExpiry.ExpireDeleteRelatedCache()

@@ -56,7 +56,7 @@ Namespace Silos.Haulier_ByDispatchLoadTypeID
             Dim ThisError As String = Nothing
 
             'Set this to prevent the HourGlass triggering when we wouldn't actually expect that
-            Helpers.APSV.LastActivityDateTime = DateTime.Now
+            Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
             Try
 
@@ -73,8 +73,8 @@ Namespace Silos.Haulier_ByDispatchLoadTypeID
                     ' both IsActive and LoadTypeID match exactly, and it never serves as the
                     ' source for a different request.
                     If CacheItem.IsMaxRows Then
-                        If Helpers.GeneralHelpers.ExactMatch(CacheItem.IsActive, IsActive) AndAlso
-                           Helpers.GeneralHelpers.ExactMatch(CacheItem.LoadTypeID, LoadTypeID) Then
+                        If Common.Helpers.GeneralHelpers.ExactMatch(CacheItem.IsActive, IsActive) AndAlso
+                           Common.Helpers.GeneralHelpers.ExactMatch(CacheItem.LoadTypeID, LoadTypeID) Then
                             item = CacheItem
                             Exit For
                         Else
@@ -88,7 +88,7 @@ Namespace Silos.Haulier_ByDispatchLoadTypeID
                     If Not CacheItem.IsActive OrElse
                        CacheItem.IsActive = IsActive Then
                         'Return a specific version from the cache - avoid ?any? criteria
-                        If Helpers.GeneralHelpers.ExactMatch(CacheItem.LoadTypeID, LoadTypeID) Then
+                        If Common.Helpers.GeneralHelpers.ExactMatch(CacheItem.LoadTypeID, LoadTypeID) Then
                             ' Reached when the cached set holds all rows (IsActive False) or was
                             ' loaded with the same IsActive. ApplyLinq can narrow an all-rows set
                             ' to active hauliers, but a set loaded with IsActive True can never
@@ -110,9 +110,9 @@ Namespace Silos.Haulier_ByDispatchLoadTypeID
                     item.CacheItemID = Date.Now.Ticks
                     ' The ID set above is a tick count (100 ns per tick), so two loads in the same
                     ' tick would share an ID and CacheExists would return False for it.
-                    item.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(20616)
-                    item.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(20616)
-                    item.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(20616)
+                    item.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20616)
+                    item.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20616)
+                    item.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20616)
                     Dim cn As New Connection
                     Dim cmd As SqlClient.SqlCommand
                     Dim objDA As New SqlClient.SqlDataAdapter
@@ -128,7 +128,7 @@ Namespace Silos.Haulier_ByDispatchLoadTypeID
                     'Connect to the DB
                     Try
 
-                        Helpers.APSV.ShowDALHourGlass?.Invoke()
+                        Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
                         If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(cn.ConnectionError)
 
@@ -192,7 +192,7 @@ Namespace Silos.Haulier_ByDispatchLoadTypeID
 
                 If item.IsMaxRows Then
 
-                    Helpers.APSV.HandleDALIsMaxRows?.Invoke(item)
+                    Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(item)
 
                 End If
 
@@ -203,7 +203,7 @@ Namespace Silos.Haulier_ByDispatchLoadTypeID
 
                 ' Runs on every exit, including cache hits where ShowDALHourGlass was never
                 ' invoked and the early return after a failed load.
-                Helpers.APSV.HideDALHourGlass?.Invoke()
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 
             End Try
 

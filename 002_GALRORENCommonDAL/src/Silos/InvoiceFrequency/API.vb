@@ -70,9 +70,9 @@ Namespace Silos.InvoiceFrequency
                     ' This method adds entries only after MasterData is set, so a cache hit skips
                     ' the query; the ID is the load time in ticks, 10,000,000 per second.
                     cacheEntry.CacheItemID = Date.Now.Ticks
-                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(MasterDataLayerCodes.InvoiceFrequency)
-                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(MasterDataLayerCodes.InvoiceFrequency)
-                    cacheEntry.MaxRows = DataLayer.GetMaxRows(MasterDataLayerCodes.InvoiceFrequency)
+                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(21649)
+                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(21649)
+                    cacheEntry.MaxRows = DataLayer.GetMaxRows(21649)
 
                     Dim oConnection As New Connection
                     Dim command As SqlCommand

@@ -87,9 +87,9 @@ Namespace Silos.InvoiceLineType
                     ' This method adds entries only after MasterData is set, so a matched hit
                     ' skips the query; the ID is the load time in ticks.
                     cacheEntry.CacheItemID = Date.Now.Ticks
-                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(MasterDataLayerCodes.InvoiceLineType)
-                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(MasterDataLayerCodes.InvoiceLineType)
-                    cacheEntry.MaxRows = DataLayer.GetMaxRows(MasterDataLayerCodes.InvoiceLineType)
+                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(21535)
+                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(21535)
+                    cacheEntry.MaxRows = DataLayer.GetMaxRows(21535)
 
                     Dim oConnection As New Connection
                     Dim command As SqlCommand

@@ -73,9 +73,9 @@ Namespace Silos.InvoiceLineType_List
                     ' This method adds entries only once MasterData is set, so a hit skips the
                     ' query; the ID is the load time in ticks.
                     cacheEntry.CacheItemID = Date.Now.Ticks
-                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(MasterDataLayerCodes.InvoiceLineTypeID)
-                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(MasterDataLayerCodes.InvoiceLineTypeID)
-                    cacheEntry.MaxRows = DataLayer.GetMaxRows(MasterDataLayerCodes.InvoiceLineTypeID)
+                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(21543)
+                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(21543)
+                    cacheEntry.MaxRows = DataLayer.GetMaxRows(21543)
 
                     Dim oConnection As New Connection
                     Dim command As SqlCommand

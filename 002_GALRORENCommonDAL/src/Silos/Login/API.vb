@@ -65,7 +65,7 @@ Namespace Silos.Login
 
 					cmdProc.Connection = DBConn.Conn
 					cmdProc.CommandType = CommandType.StoredProcedure
-					cmdProc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Framework.DBWebCachedExpiry.GALRORENFunctions.LOGIN)
+					cmdProc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21277)
 
 					cmdProc.CommandText = ProcResult.ProcName
 					cmdProc.Parameters.AddRange(ParamList.ToArray())
@@ -83,13 +83,13 @@ Namespace Silos.Login
 						ProcResult.ReturnValue = DirectCast(cmdProc.Parameters("@DBUserID").Value, Integer?)
 					End If
 					' Only non-web callers save the LOGIN expiry entry.
-					If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(DBWebCachedExpiry.GALRORENFunctions.LOGIN)
+					If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(21277)
 					ProcResult.Finalise(exceptionMessageProcDebug, StartDateTime)
 
 				Catch ex As SqlClient.SqlException
-					ProcResult.Finalise(exceptionMessageProcDebug, StartDateTime, sqlEx:=ex)
+					ProcResult.Finalise(exceptionMessageProcDebug, StartDateTime, sqlException:=ex)
 				Catch ex As Exception
-					ProcResult.Finalise(exceptionMessageProcDebug, StartDateTime, ex:=ex)
+					ProcResult.Finalise(exceptionMessageProcDebug, StartDateTime, exception:=ex)
 				Finally
 					' Set in Finally, so server messages gathered before a failure still reach the
 					' caller.

@@ -71,9 +71,9 @@ Namespace Silos.LoginSession
 				If CachedData.MasterData Is Nothing Then
 					' Ticks give the item the ID that CacheExists looks up.
 					CachedData.CacheItemID = DateTime.Now.Ticks
-					CachedData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Framework.DBWebCachedExpiry.GALRORENFunctions.LOGIN_SESSION)
-					CachedData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Framework.DBWebCachedExpiry.GALRORENFunctions.LOGIN_SESSION)
-					CachedData.MaxRows = APSV.DataLayer.GetMaxRows(Framework.DBWebCachedExpiry.GALRORENFunctions.LOGIN_SESSION)
+					CachedData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19316)
+					CachedData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19316)
+					CachedData.MaxRows = APSV.DataLayer.GetMaxRows(19316)
 
 					Dim DBConn As New Framework.Connection
 					Dim cmdProc As SqlClient.SqlCommand
@@ -118,9 +118,9 @@ Namespace Silos.LoginSession
 						CachedData.Finalise(exceptionMessageProcDebug, StartDateTime)
 
 					Catch ex As SqlClient.SqlException
-						CachedData.Finalise(exceptionMessageProcDebug, StartDateTime, sqlEx:=ex)
+						CachedData.Finalise(exceptionMessageProcDebug, StartDateTime, sqlException:=ex)
 					Catch ex As Exception
-						CachedData.Finalise(exceptionMessageProcDebug, StartDateTime, ex:=ex)
+						CachedData.Finalise(exceptionMessageProcDebug, StartDateTime, exception:=ex)
 					Finally
 						If DBConn IsNot Nothing Then
 							DBConn.CloseConn()

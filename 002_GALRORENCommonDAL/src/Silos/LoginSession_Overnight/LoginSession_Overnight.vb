@@ -63,7 +63,7 @@ Namespace Silos.LoginSession_Overnight
 					cmdProc.CommandType = CommandType.StoredProcedure
 
 					If OverrideQueryTimeout Is Nothing Then
-						cmdProc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Framework.DBWebCachedExpiry.GALRORENFunctions.LOGIN_SESSION_OVERNIGHT)
+						cmdProc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20099)
 					Else
 						cmdProc.CommandTimeout = OverrideQueryTimeout
 					End If
@@ -80,9 +80,9 @@ Namespace Silos.LoginSession_Overnight
 					ProcResult.Finalise(exceptionMessageProcDebug, StartDateTime)
 
 				Catch ex As SqlClient.SqlException
-					ProcResult.Finalise(exceptionMessageProcDebug, StartDateTime, sqlEx:=ex)
+					ProcResult.Finalise(exceptionMessageProcDebug, StartDateTime, sqlException:=ex)
 				Catch ex As Exception
-					ProcResult.Finalise(exceptionMessageProcDebug, StartDateTime, ex:=ex)
+					ProcResult.Finalise(exceptionMessageProcDebug, StartDateTime, exception:=ex)
 				Finally
 					' Set in Finally, so messages gathered before a failure are still returned.
 					ProcResult.Information = _infoMessage

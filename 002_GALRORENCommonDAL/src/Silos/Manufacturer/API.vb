@@ -78,7 +78,7 @@ Public Class API
                 result.Parameters = result.SQLParameters
                 Try
                     ' Shown only on a cache miss, but the outer Finally hides it on every call.
-                    If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass()
+                    If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass.Invoke()
 
 
                     If Not oConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -135,11 +135,11 @@ Public Class API
             ' Also reached on a cache hit, so the handler runs every time a capped list is
             ' returned.
             If result.IsMaxRows Then
-                If APSV.HandleDALIsMaxRows IsNot Nothing Then APSV.HandleDALIsMaxRows(result)
+                If APSV.HandleDALIsMaxRows IsNot Nothing Then APSV.HandleDALIsMaxRows.Invoke(result)
             End If
 
         Finally
-            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass()
+            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass.Invoke()
         End Try
 
         Return result
@@ -169,7 +169,7 @@ Public Class API
 
             ' Parameters are built before this point, but a failure while building them still
             ' reaches the outer Finally that hides the indicator.
-            If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass()
+            If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass.Invoke()
 
             Dim oConn As New Connection
             Dim oCmd As SqlCommand
@@ -214,7 +214,7 @@ Public Class API
 
             Return result
         Finally
-            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass()
+            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass.Invoke()
         End Try
     End Function
 
@@ -233,7 +233,7 @@ Public Class API
                 .RootName = "Manufacturer",
                 .Parameters = uspParameters, .ProcType = ProcType.DELETE}
 
-            If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass()
+            If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass.Invoke()
 
             Dim oConn As New Connection
             Dim oCmd As SqlCommand
@@ -273,7 +273,7 @@ Public Class API
 
             Return result
         Finally
-            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass()
+            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass.Invoke()
         End Try
     End Function
 

@@ -88,7 +88,7 @@ Public Class API
                 'Get Data
                 cache.Parameters = cache.SQLParameters
                 Try
-                    If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass()
+                    If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass.Invoke()
                     If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(cn.ConnectionError)
                     sc = New SqlCommand With {.Connection = cn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = cache.QueryTimeout, .CommandText = cache.ProcName}
                     sc.Parameters.AddRange(cache.SQLParameters.ToArray)
@@ -142,7 +142,7 @@ Public Class API
         Finally
             ' This runs on every exit, including cache hits where ShowDALHourGlass was never
             ' called.
-            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass()
+            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass.Invoke()
         End Try
     End Function
 
@@ -171,7 +171,7 @@ Public Class API
             sqlparams.Add(ParameterHelper.CreateParameter("IsActive", SqlDbType.Bit, ParameterDirection.Input, IsActive))
             Dim pr As New ProcResult With {.ProcName = "usp_SaveModelGroup", .RootName = "ModelGroup", .Parameters = sqlparams, .ProcType = Constants.Enums.ProcType.SAVE}
 
-            If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass()
+            If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass.Invoke()
             Dim cn As New Connection
             Dim sc As SqlCommand
             Dim sqlCallHistoryID As Long = Date.Now.Ticks
@@ -211,7 +211,7 @@ Public Class API
 
             Return pr
         Finally
-            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass()
+            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass.Invoke()
         End Try
     End Function
 
@@ -227,7 +227,7 @@ Public Class API
             sqlparams.Add(ParameterHelper.CreateParameter("ModelGroupID", SqlDbType.Int, ParameterDirection.Input, ModelGroupID))
             Dim pr As New ProcResult With {.ProcName = "usp_DeleteModelGroup", .RootName = "ModelGroup", .Parameters = sqlparams, .ProcType = Constants.Enums.ProcType.DELETE}
 
-            If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass()
+            If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass.Invoke()
             Dim cn As New Connection
             Dim sqlCallHistoryID As Long = Date.Now.Ticks
 
@@ -261,7 +261,7 @@ Public Class API
 
             Return pr
         Finally
-            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass()
+            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass.Invoke()
         End Try
     End Function
 

@@ -91,9 +91,9 @@ Namespace Silos.ModelGroupItem
                     ' Ticks give an id that CacheExists can look up. Two loads in the same tick
                     ' would share an id.
                     lItem.CacheItemID = DateTime.Now.Ticks
-                    lItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.ProcsList.usp_GetModelGroupItem)
-                    lItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.ProcsList.usp_GetModelGroupItem)
-                    lItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.ProcsList.usp_GetModelGroupItem)
+                    lItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21465)
+                    lItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21465)
+                    lItem.MaxRows = APSV.DataLayer.GetMaxRows(21465)
 
                     Dim lConn As New Framework.Connection
                     Dim lCmd As SqlClient.SqlCommand
@@ -208,7 +208,7 @@ Namespace Silos.ModelGroupItem
                     lCmd = New SqlClient.SqlCommand With {
                         .Connection = lConn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.ProcsList.usp_SaveModelGroupItem),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21467),
                         .CommandText = lProcResult.ProcName
                     }
 
@@ -224,7 +224,7 @@ Namespace Silos.ModelGroupItem
                     End If
 
                     ' Only non-web callers record the save through DBWebCacheExpiry.
-                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(Constants.Enums.ProcsList.usp_SaveModelGroupItem)
+                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(21467)
 
                     lProcResult.Finalise(lAuditDesc, lAuditID)
 
@@ -285,7 +285,7 @@ Namespace Silos.ModelGroupItem
                     lCmd = New SqlClient.SqlCommand With {
                         .Connection = lConn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.ProcsList.usp_DeleteModelGroupItem),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21463),
                         .CommandText = lProcResult.ProcName
                     }
 
@@ -293,7 +293,7 @@ Namespace Silos.ModelGroupItem
                     lCmd.ExecuteNonQuery()
 
                     ' Only non-web callers record the delete through DBWebCacheExpiry.
-                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(Constants.Enums.ProcsList.usp_DeleteModelGroupItem)
+                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(21463)
 
                     lProcResult.Finalise(lAuditDesc, lAuditID)
 

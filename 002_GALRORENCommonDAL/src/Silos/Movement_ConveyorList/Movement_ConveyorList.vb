@@ -1,4 +1,4 @@
-Imports System.Data.SqlClient
+Imports Microsoft.Data.SqlClient
 Imports System.Collections.Concurrent
 Imports GALROREN.Common.DAL.Helpers
 Imports GALROREN.Common.DAL.Framework

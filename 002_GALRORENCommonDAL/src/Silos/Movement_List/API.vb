@@ -79,58 +79,58 @@ Function [Get](Optional ByVal AddedFromDate As DateTime? = Nothing, _
             ' rows further could miss rows, so every filter must match exactly, including unset
             ' ones.
             If cachedItem.IsMaxRows Then
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedFromDate, AddedFromDate) OrElse Not Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedToDate, AddedToDate) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedFromDate, AddedFromDate) OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedToDate, AddedToDate) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetModelID, AssetModelID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetModelID, AssetModelID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetSerialNo, AssetSerialNo) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetSerialNo, AssetSerialNo) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetTypeID, AssetTypeID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetTypeID, AssetTypeID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.ConsignmentClientID, ConsignmentClientID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ConsignmentClientID, ConsignmentClientID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.ManufacturerID, ManufacturerID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ManufacturerID, ManufacturerID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.MovementTypeID, MovementTypeID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.MovementTypeID, MovementTypeID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.FromLocationID, FromLocationID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.FromLocationID, FromLocationID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.ChargeableDispatchOrderID, ChargeableDispatchOrderID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ChargeableDispatchOrderID, ChargeableDispatchOrderID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.DispatchOrderID, DispatchOrderID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.DispatchOrderID, DispatchOrderID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedByUID, AddedByUID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedByUID, AddedByUID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.FilterFromStockLocationName, FilterFromStockLocationName) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.FilterFromStockLocationName, FilterFromStockLocationName) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.FilterToStockLocationName, FilterToStockLocationName) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.FilterToStockLocationName, FilterToStockLocationName) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.CompositeOwnerClientID, CompositeOwnerClientID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.CompositeOwnerClientID, CompositeOwnerClientID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.ReturnReasonID, ReturnReasonID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ReturnReasonID, ReturnReasonID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.ModelGroupID, ModelGroupID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ModelGroupID, ModelGroupID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.WorkflowTypeID, WorkflowTypeID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.WorkflowTypeID, WorkflowTypeID) Then
                     Continue For
                 End If
-                If Not Helpers.GeneralHelpers.ExactMatch(cachedItem.ServiceContractID, ServiceContractID) Then
+                If Not Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ServiceContractID, ServiceContractID) Then
                     Continue For
                 End If
                 CItem = cachedItem
@@ -139,25 +139,25 @@ Function [Get](Optional ByVal AddedFromDate As DateTime? = Nothing, _
             ' A complete item can serve a narrower request. Its unset filters accept any requested
             ' value because ApplyLinq narrows afterwards. The dates, FromLocationID and both
             ' location names are not passed to ApplyLinq, so they must match exactly.
-            If Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedFromDate, AddedFromDate) AndAlso Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedToDate, AddedToDate) Then
-                If Not cachedItem.AssetModelID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetModelID, AssetModelID) Then
-                    If cachedItem.AssetSerialNo Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetSerialNo, AssetSerialNo) Then
-                        If Not cachedItem.AssetTypeID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetTypeID, AssetTypeID) Then
-                            If Not cachedItem.ConsignmentClientID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.ConsignmentClientID, ConsignmentClientID) Then
-                                If Not cachedItem.ManufacturerID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.ManufacturerID, ManufacturerID) Then
-                                    If Not cachedItem.MovementTypeID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.MovementTypeID, MovementTypeID) Then
-                                        If Helpers.GeneralHelpers.ExactMatch(cachedItem.FromLocationID, FromLocationID) Then
-                                            If Not cachedItem.ChargeableDispatchOrderID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.ChargeableDispatchOrderID, ChargeableDispatchOrderID) Then
-                                                If Not cachedItem.DispatchOrderID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.DispatchOrderID, DispatchOrderID) Then
-                                                    If Not cachedItem.AddedByUID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedByUID, AddedByUID) Then
+            If Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedFromDate, AddedFromDate) AndAlso Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedToDate, AddedToDate) Then
+                If Not cachedItem.AssetModelID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetModelID, AssetModelID) Then
+                    If cachedItem.AssetSerialNo Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetSerialNo, AssetSerialNo) Then
+                        If Not cachedItem.AssetTypeID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AssetTypeID, AssetTypeID) Then
+                            If Not cachedItem.ConsignmentClientID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ConsignmentClientID, ConsignmentClientID) Then
+                                If Not cachedItem.ManufacturerID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ManufacturerID, ManufacturerID) Then
+                                    If Not cachedItem.MovementTypeID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.MovementTypeID, MovementTypeID) Then
+                                        If Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.FromLocationID, FromLocationID) Then
+                                            If Not cachedItem.ChargeableDispatchOrderID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ChargeableDispatchOrderID, ChargeableDispatchOrderID) Then
+                                                If Not cachedItem.DispatchOrderID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.DispatchOrderID, DispatchOrderID) Then
+                                                    If Not cachedItem.AddedByUID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.AddedByUID, AddedByUID) Then
                                                         ' VB string = treats Nothing and "" as equal, so an
                                                         ' unset name matches an empty one.
                                                         If cachedItem.FilterFromStockLocationName = FilterFromStockLocationName AndAlso cachedItem.FilterToStockLocationName = FilterToStockLocationName Then
-                                                            If Not cachedItem.CompositeOwnerClientID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.CompositeOwnerClientID, CompositeOwnerClientID) Then
-                                                                If Not cachedItem.ReturnReasonID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.ReturnReasonID, ReturnReasonID) Then
-                                                                    If Not cachedItem.ModelGroupID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.ModelGroupID, ModelGroupID) Then
-                                                                        If Not cachedItem.WorkflowTypeID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.WorkflowTypeID, WorkflowTypeID) Then
-                                                                            If Not cachedItem.ServiceContractID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(cachedItem.ServiceContractID, ServiceContractID) Then
+                                                            If Not cachedItem.CompositeOwnerClientID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.CompositeOwnerClientID, CompositeOwnerClientID) Then
+                                                                If Not cachedItem.ReturnReasonID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ReturnReasonID, ReturnReasonID) Then
+                                                                    If Not cachedItem.ModelGroupID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ModelGroupID, ModelGroupID) Then
+                                                                        If Not cachedItem.WorkflowTypeID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.WorkflowTypeID, WorkflowTypeID) Then
+                                                                            If Not cachedItem.ServiceContractID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(cachedItem.ServiceContractID, ServiceContractID) Then
                                                                                 CItem = cachedItem
                                                                                 Exit For
                                                                             End If
@@ -195,7 +195,7 @@ Function [Get](Optional ByVal AddedFromDate As DateTime? = Nothing, _
             Try
                 ' The outer Finally hides this again on every exit, including the early return
                 ' after a failed fetch.
-                Helpers.APSV.ShowDALHourGlass?.Invoke()
+                Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
                 'Open DB Connection
                 If Not DBConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(DBConn.ConnectionError)
                 cmd = New SqlCommand With {.Connection = DBConn.Conn, _
@@ -240,7 +240,7 @@ Function [Get](Optional ByVal AddedFromDate As DateTime? = Nothing, _
         ' This fires whenever a truncated item is served, including cache hits, not just when it
         ' was first fetched.
         If CItem.IsMaxRows Then
-            Helpers.APSV.HandleDALIsMaxRows?.Invoke(CItem)
+            Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(CItem)
         End If
         'Return the Data Requested from CacheItem
         Return CItem.ApplyLinq( _
@@ -259,7 +259,7 @@ Function [Get](Optional ByVal AddedFromDate As DateTime? = Nothing, _
                         )
     Finally
         ' Runs on every exit path, including exceptions thrown while scanning the cache.
-        Helpers.APSV.HideDALHourGlass?.Invoke()
+        Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
 
 End Function

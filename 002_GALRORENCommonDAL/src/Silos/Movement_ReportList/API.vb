@@ -1,16 +1,21 @@
 Imports Microsoft.Data.SqlClient
 Imports GALROREN.Common.DAL.Framework
 Imports GALROREN.Common.Helpers
+Imports GALROREN.Common.Helpers.GeneralHelpers
+Imports GALROREN.Common.Enums.DRGWEBEnums
+Imports GALROREN.Common.DAL.Helpers
+Imports GALROREN.Common.Exceptions
+Imports System.Collections.Concurrent
 
 Namespace Silos.Movement_ReportList
 
-    Public Class CacheExpiry
+    Partial Public Class CacheExpiry
     End Class
 
     ''' <summary>
     ''' Each API instance keeps its own cache list, so two instances never share cached results.
     ''' </summary>
-    Public Class API
+    Partial Public Class API
 
         Private ReadOnly _appDbCredentials As AppDBCredentials
 
@@ -183,6 +188,25 @@ Namespace Silos.Movement_ReportList
             End Try
 
         End Function
+
+#End Region
+
+
+
+#Region " Internal Properties "
+
+
+
+#End Region
+
+#Region " Cache Methods "
+
+
+
+#End Region
+
+#Region " Get Methods "
+
 
 #End Region
 

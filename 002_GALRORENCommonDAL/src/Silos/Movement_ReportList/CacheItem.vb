@@ -1,7 +1,7 @@
 #If NetCore Then
 Imports Microsoft.Data.SqlClient
 #Else
-Imports System.Data.SqlClient
+Imports Microsoft.Data.SqlClient
 #End If
 Imports GALROREN.Common.DAL.Framework
 Imports GALROREN.Common.DAL.Helpers
@@ -12,7 +12,7 @@ Namespace Silos.Movement_ReportList
     ''' Filter settings for the stock movement report. They hold the query parameters and can derive
     ''' a new item whose rows are filtered in memory from this item's MasterData.
     ''' </summary>
-    Public Class CacheItem
+    Partial Public Class CacheItem
         Inherits GALROREN.Common.DAL.Framework.CacheItem
 
 #Region "props"
@@ -64,25 +64,25 @@ Namespace Silos.Movement_ReportList
                 ' A new list with new parameter objects is built on every read. The two dates are
                 ' sent as SqlDbType.Date, so any time part is not carried into the query.
                 Return New List(Of SqlParameter) From {
-                    ParameterHelper.CreateParameter("AddedFromDate", Data.SqlDbType.Date, Data.ParameterDirection.Input, CObj(Me.AddedFromDate)),
-                    ParameterHelper.CreateParameter("AddedToDate", Data.SqlDbType.Date, Data.ParameterDirection.Input, CObj(Me.AddedToDate)),
-                    ParameterHelper.CreateParameter("AddedByUID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.AddedByUID)),
-                    ParameterHelper.CreateParameter("AssetModelID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.AssetModelID)),
-                    ParameterHelper.CreateParameter("AssetSerialNo", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, Me.AssetSerialNo),
-                    ParameterHelper.CreateParameter("AssetTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.AssetTypeID)),
-                    ParameterHelper.CreateParameter("ChargeableDispatchOrderID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.ChargeableDispatchOrderID)),
-                    ParameterHelper.CreateParameter("ConsignmentClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.ConsignmentClientID)),
-                    ParameterHelper.CreateParameter("DispatchOrderID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.DispatchOrderID)),
-                    ParameterHelper.CreateParameter("FilterFromStockLocationName", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, Me.FilterFromStockLocationName),
-                    ParameterHelper.CreateParameter("FilterToStockLocationName", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, Me.FilterToStockLocationName),
-                    ParameterHelper.CreateParameter("FromLocationID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.FromLocationID)),
-                    ParameterHelper.CreateParameter("ManufacturerID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.ManufacturerID)),
-                    ParameterHelper.CreateParameter("MovementTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.MovementTypeID)),
-                    ParameterHelper.CreateParameter("OwnerClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.OwnerClientID)),
-                    ParameterHelper.CreateParameter("ReturnReasonID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.ReturnReasonID)),
-                    ParameterHelper.CreateParameter("ModelGroupID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.ModelGroupID)),
-                    ParameterHelper.CreateParameter("WorkflowTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.WorkflowTypeID)),
-                    ParameterHelper.CreateParameter("ServiceContractID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CObj(Me.ServiceContractID))
+                    ParameterHelper.CreateParameter("AddedFromDate", SqlDbType.Date, ParameterDirection.Input, CObj(Me.AddedFromDate)),
+                    ParameterHelper.CreateParameter("AddedToDate", SqlDbType.Date, ParameterDirection.Input, CObj(Me.AddedToDate)),
+                    ParameterHelper.CreateParameter("AddedByUID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.AddedByUID)),
+                    ParameterHelper.CreateParameter("AssetModelID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.AssetModelID)),
+                    ParameterHelper.CreateParameter("AssetSerialNo", SqlDbType.VarChar, ParameterDirection.Input, Me.AssetSerialNo),
+                    ParameterHelper.CreateParameter("AssetTypeID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.AssetTypeID)),
+                    ParameterHelper.CreateParameter("ChargeableDispatchOrderID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.ChargeableDispatchOrderID)),
+                    ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.ConsignmentClientID)),
+                    ParameterHelper.CreateParameter("DispatchOrderID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.DispatchOrderID)),
+                    ParameterHelper.CreateParameter("FilterFromStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, Me.FilterFromStockLocationName),
+                    ParameterHelper.CreateParameter("FilterToStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, Me.FilterToStockLocationName),
+                    ParameterHelper.CreateParameter("FromLocationID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.FromLocationID)),
+                    ParameterHelper.CreateParameter("ManufacturerID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.ManufacturerID)),
+                    ParameterHelper.CreateParameter("MovementTypeID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.MovementTypeID)),
+                    ParameterHelper.CreateParameter("OwnerClientID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.OwnerClientID)),
+                    ParameterHelper.CreateParameter("ReturnReasonID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.ReturnReasonID)),
+                    ParameterHelper.CreateParameter("ModelGroupID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.ModelGroupID)),
+                    ParameterHelper.CreateParameter("WorkflowTypeID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.WorkflowTypeID)),
+                    ParameterHelper.CreateParameter("ServiceContractID", SqlDbType.Int, ParameterDirection.Input, CObj(Me.ServiceContractID))
                     }
             End Get
         End Property

@@ -88,9 +88,9 @@ Public Class API
       If CacheItem.MasterData Is Nothing Then
         ' Load time in ticks. Items loaded in the same tick share an ID.
         CacheItem.CacheItemID = DateTime.Now.Ticks
-        CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(QueryTimeoutProfile.Silo.Movement_StockCageAssetList.[Get])
-        CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(ExpiryProfile.Silo.Movement_StockCageAssetList.[Get])
-        CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(MaxRowProfile.Silo.Movement_StockCageAssetList.[Get])
+        CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20188)
+        CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20188)
+        CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20188)
         Dim c As New Connection
         Dim da As New SqlDataAdapter
         Dim dt As New DataTable

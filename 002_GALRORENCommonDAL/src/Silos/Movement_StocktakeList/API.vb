@@ -89,9 +89,9 @@ Public Class API
       If CacheItem.MasterData Is Nothing Then
         ' Load time in ticks. Items loaded in the same tick share an ID.
         CacheItem.CacheItemID = DateTime.Now.Ticks
-        CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(QueryTimeoutProfile.Silo.Movement_StocktakeList.[Get])
-        CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(ExpiryProfile.Silo.Movement_StocktakeList.[Get])
-        CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(MaxRowProfile.Silo.Movement_StocktakeList.[Get])
+        CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20806)
+        CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20806)
+        CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20806)
         Dim c As New Connection
         Dim da As New SqlDataAdapter
         Dim dt As New DataTable

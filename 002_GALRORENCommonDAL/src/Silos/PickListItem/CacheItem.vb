@@ -15,7 +15,7 @@ Namespace Silos.PickListItem
 				Dim lParameters As New List(Of Microsoft.Data.SqlClient.SqlParameter)
 				' A Nothing PickListItemID goes to CreateParameter unchanged. The parameter name
 				' has to match the stored procedure's parameter.
-				lParameters.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("PickListItemID", Data.SqlDbType.Int, Data.ParameterDirection.Input, PickListItemID))
+				lParameters.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("PickListItemID", SqlDbType.Int, ParameterDirection.Input, PickListItemID))
 				Return lParameters
 			End Get
 		End Property

@@ -63,7 +63,7 @@ Namespace Silos.PickListItem_Abort
 				Catch oException As Microsoft.Data.SqlClient.SqlException
 					lProcResult.Finalise(lMsg, lStart, sqlException:=oException)
 				Catch bException As Exception
-					lProcResult.Finalise(lMsg, lStart, generalException:=bException)
+					lProcResult.Finalise(lMsg, lStart, exception:=bException)
 				Finally
 					' Info messages are attached whether the call succeeded or failed.
 					lProcResult.Information = _infoMessage

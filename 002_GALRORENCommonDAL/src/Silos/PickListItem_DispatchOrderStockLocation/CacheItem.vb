@@ -13,7 +13,7 @@ Namespace Silos.PickListItem_DispatchOrderStockLocation
 			Get
 				Dim lParameters As New List(Of Microsoft.Data.SqlClient.SqlParameter)
 				' Sent as VarChar, so the name reaches the procedure as non-Unicode text.
-				lParameters.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("ItemStockLocationName", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, ItemStockLocationName))
+				lParameters.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("ItemStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, ItemStockLocationName))
 				Return lParameters
 			End Get
 		End Property

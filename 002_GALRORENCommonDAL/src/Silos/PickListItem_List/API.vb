@@ -17,7 +17,7 @@ Namespace Silos.PickListItem_List
 		End Property
 		Public Sub New(ByVal appDBCredentials As AppDBCredentials)				'  The class constructor.
 			With Me
-				._appDbCredentials = appDBCredentials
+				Me._appDbCredentials = appDBCredentials
 			End With
 		End Sub
 #Region "Methods - Instance"
@@ -118,7 +118,7 @@ Namespace Silos.PickListItem_List
 					Catch oException As Microsoft.Data.SqlClient.SqlException
 						lCacheItem.Finalise(lMsg, lStart, sqlException:=oException)
 					Catch ex As Exception
-						lCacheItem.Finalise(lMsg, lStart, generalException:=ex)
+						lCacheItem.Finalise(lMsg, lStart, exception:=ex)
 					Finally
 						If lDBConn IsNot Nothing Then lDBConn.CloseConn()
 						lDBConn.Dispose()

@@ -11,7 +11,7 @@ Namespace Silos.PickList_Confirm
 ''' <summary>
 ''' Data Access Layer (DAL) for the process [usp_ProcessPickList_Confirm]
 ''' </summary>
-Public Class API
+Partial Public Class API
 
 #Region " Properties "
 
@@ -127,6 +127,19 @@ Public Class API
     End Sub
 
 #End Region
+
+
+' <summary>
+' Data Access Layer (DAL) for the process [usp_ProcessPickList_Confirm]
+' </summary>
+
+    Default Public ReadOnly Property CacheExists(ByVal id As Long) As Boolean
+        Get
+            ' Returns True only when exactly one entry has this ID. No match and duplicate IDs
+            ' both give False.
+            Return (CacheItemList.Where(Function(item) item.CacheItemID = id).Count = 1)
+        End Get
+    End Property
 
 End Class
 

@@ -11,7 +11,7 @@ Namespace Silos.PickList_List
 ''' <summary>
 ''' Data Access Layer (DAL) for the view [usp_GetPickList_List]
 ''' </summary>
-Public Class API
+Partial Public Class API
 
 #Region " Properties "
 
@@ -254,6 +254,19 @@ Public Class API
     End Function
 
 #End Region
+
+
+' <summary>
+' Data Access Layer (DAL) for the view [usp_GetPickList_List]
+' </summary>
+
+    Default Public ReadOnly Property CacheExists(ByVal id As Long) As Boolean
+        Get
+            ' Returns True only when exactly one entry has this ID. No match and duplicate IDs
+            ' both give False.
+            Return (CacheItemList.Where(Function(item) item.CacheItemID = id).Count = 1)
+        End Get
+    End Property
 
 End Class
 

@@ -160,12 +160,12 @@ Namespace Silos.RepatAssetAction
                     Catch sqlEx As SqlClient.SqlException
 
                         ' aw, balls..
-                        returnVal.Finalise(validationResult, queryStartTicks, sqlEx:=sqlEx)
+                        returnVal.Finalise(validationResult, queryStartTicks, sqlException:=sqlEx)
 
                     Catch ex As Exception
 
                         ' bugger..
-                        returnVal.Finalise(validationResult, queryStartTicks, ex:=ex)
+                        returnVal.Finalise(validationResult, queryStartTicks, exception:=ex)
 
                     Finally
 
@@ -290,12 +290,12 @@ Namespace Silos.RepatAssetAction
                 Catch sqlEx As SqlClient.SqlException
 
                     ' aw, balls..
-                    procResult.Finalise(validationResult, queryStartTicks, sqlEx:=sqlEx)
+                    procResult.Finalise(validationResult, queryStartTicks, sqlException:=sqlEx)
 
                 Catch ex As Exception
 
                     ' bugger..
-                    procResult.Finalise(validationResult, queryStartTicks, ex:=ex)
+                    procResult.Finalise(validationResult, queryStartTicks, exception:=ex)
 
                 Finally
 
@@ -391,12 +391,12 @@ Namespace Silos.RepatAssetAction
                 Catch sqlEx As SqlClient.SqlException
 
                     ' aw, balls..
-                    procResult.Finalise(validationResult, queryStartTicks, sqlEx:=sqlEx)
+                    procResult.Finalise(validationResult, queryStartTicks, sqlException:=sqlEx)
 
                 Catch ex As Exception
 
                     ' bugger..
-                    procResult.Finalise(validationResult, queryStartTicks, ex:=ex)
+                    procResult.Finalise(validationResult, queryStartTicks, exception:=ex)
 
                 Finally
 

@@ -117,12 +117,12 @@ Namespace Silos.RepatAssetActionImport_Delete
                 Catch sqlEx As SqlClient.SqlException
 
                     ' aw, balls..
-                    procResult.Finalise(validationResult, queryStartTicks, sqlEx:=sqlEx)
+                    procResult.Finalise(validationResult, queryStartTicks, sqlException:=sqlEx)
 
                 Catch ex As Exception
 
                     ' bugger..
-                    procResult.Finalise(validationResult, queryStartTicks, ex:=ex)
+                    procResult.Finalise(validationResult, queryStartTicks, exception:=ex)
 
                 Finally
 

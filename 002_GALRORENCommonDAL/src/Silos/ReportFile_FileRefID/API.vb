@@ -69,7 +69,7 @@ Namespace Silos.ReportFile_FileRefID
 						comm = New SqlCommand With {
 							.Connection = conn.Conn,
 							.CommandType = CommandType.StoredProcedure,
-							.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.ListType.ReportFile_FileRefID),
+							.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18404),
 							.CommandText = result.ProcName
 						}
 						comm.Parameters.AddRange(sqlParams.ToArray)
@@ -83,7 +83,7 @@ Namespace Silos.ReportFile_FileRefID
 							result.ReturnValue = DirectCast(comm.Parameters("@ReportFileID").Value, Integer?)
 						End If
 
-						If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(Constants.ListType.ReportFile_FileRefID)
+						If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(18404)
 
 						result.Finalise(exceptionEx, commStartTicks)
 

@@ -68,7 +68,7 @@ Namespace Silos.ReportFile_IsActive
 						comm = New SqlCommand With {
 							.Connection = conn.Conn,
 							.CommandType = CommandType.StoredProcedure,
-							.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.ListType.ReportFile_IsActive),
+							.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18405),
 							.CommandText = result.ProcName
 						}
 						comm.Parameters.AddRange(sqlParams.ToArray)
@@ -81,7 +81,7 @@ Namespace Silos.ReportFile_IsActive
 							result.ReturnValue = DirectCast(comm.Parameters("@ReportFileID").Value, Integer?)
 						End If
 
-						If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(Constants.ListType.ReportFile_IsActive)
+						If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(18405)
 
 						result.Finalise(exceptionEx, commStartTicks)
 

@@ -53,9 +53,9 @@ Namespace Silos.ReportFile_Pending
 					' The ticks give the new entry its ID, which is the value CacheExists looks
 					' up.
 					result.CacheItemID = DateTime.Now.Ticks
-					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.ListType.ReportFile_Pending)
-					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.ListType.ReportFile_Pending)
-					result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.ListType.ReportFile_Pending)
+					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18418)
+					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18418)
+					result.MaxRows = APSV.DataLayer.GetMaxRows(18418)
 
 					Using conn As New Connection
 						Dim comm As SqlCommand

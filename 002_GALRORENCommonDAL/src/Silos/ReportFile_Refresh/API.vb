@@ -57,7 +57,7 @@ Namespace Silos.ReportFile_Refresh
 						End If
 						comm.Connection = conn.Conn
 						comm.CommandType = CommandType.StoredProcedure
-						comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.ListType.ReportFile_Refresh)
+						comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18402)
 						comm.CommandText = result.ProcName
 						comm.Parameters.AddRange(sqlParams.ToArray)
 
@@ -67,7 +67,7 @@ Namespace Silos.ReportFile_Refresh
 						' during the call.
 						AddHandler comm.Connection.InfoMessage, AddressOf Proc_InfoMessage
 						comm.ExecuteNonQuery()
-						If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(Constants.ListType.ReportFile_Refresh)
+						If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(18402)
 
 						result.Finalise(exceptionEx, commStartTicks)
 

@@ -1,5 +1,212 @@
+Imports GALROREN.Common.DAL.Helpers
+Imports GALROREN.Common.Helpers
 Namespace Silos.ReturnReason
 Partial Public Class CacheExpiry
+
+
+' <summary>
+' Holds no state of its own. Both methods clear the same lists in the same order, so they can be
+' compared line by line. The only difference is that the delete path also clears CalcInStockAsset.
+' If you add or remove a list in one method, decide on purpose whether the other needs the same
+' change.
+' </summary>
+
+	''' <summary>
+	''' Call this after a return reason is saved. The calls run one after another with no Try block.
+	''' If one Clear throws, every list below it keeps its cached entries, and the exception reaches
+	''' the caller with the caches only partly expired.
+	''' </summary>
+	Public Shared Sub ExpireSaveRelatedCache()
+		' Clear takes no key, so each call empties the whole list. Every cached entry goes, not
+		' only those tied to the changed return reason. The next read of each list has to load it
+		' again, so the cost of a save grows with the number of lists named here.
+		APSV.DataLayer.Asset.CacheItemList.Clear()
+		APSV.DataLayer.Asset_DispatchOrderProcessing.CacheItemList.Clear()
+		APSV.DataLayer.Asset_DispatchPalletList.CacheItemList.Clear()
+		APSV.DataLayer.Asset_Editor.CacheItemList.Clear()
+		APSV.DataLayer.Asset_Export.CacheItemList.Clear()
+		APSV.DataLayer.Asset_List.CacheItemList.Clear()
+		APSV.DataLayer.Asset_MissingStockLocationID.CacheItemList.Clear()
+		APSV.DataLayer.Asset_OverviewList.CacheItemList.Clear()
+		APSV.DataLayer.Asset_Query.CacheItemList.Clear()
+		APSV.DataLayer.Asset_Search.CacheItemList.Clear()
+		APSV.DataLayer.Asset_StockCageList.CacheItemList.Clear()
+		APSV.DataLayer.Asset_StockTakeSearch.CacheItemList.Clear()
+		APSV.DataLayer.Asset_StocktakeSimpleSearch.CacheItemList.Clear()
+		APSV.DataLayer.AssetEvent.CacheItemList.Clear()
+		APSV.DataLayer.AssetPreCheckIn_List.CacheItemList.Clear()
+		APSV.DataLayer.AssetPreCheckInItem_ExportList.CacheItemList.Clear()
+		APSV.DataLayer.AssetPreCheckInItem_FullList.CacheItemList.Clear()
+		APSV.DataLayer.AssetPreCheckInItem_Search.CacheItemList.Clear()
+		APSV.DataLayer.AssetPreCheckInItem_SummaryList.CacheItemList.Clear()
+		APSV.DataLayer.AssetStorage_List.CacheItemList.Clear()
+		APSV.DataLayer.AssetStorage_ReportList.CacheItemList.Clear()
+		APSV.DataLayer.AssetStorage_Summary_ReportList.CacheItemList.Clear()
+		' Invoice line activity and report lists are cleared here too. Otherwise they could keep
+		' showing results built before the change until their entries are cleared by some other
+		' path.
+		APSV.DataLayer.ClientInvoiceLine_AssetActivity.CacheItemList.Clear()
+		APSV.DataLayer.ClientInvoiceLine_ReportList.CacheItemList.Clear()
+		APSV.DataLayer.ConveyorOutput.CacheItemList.Clear()
+		APSV.DataLayer.ConveyorOutput_ByStockCageStockLocationID.CacheItemList.Clear()
+		APSV.DataLayer.ConveyorOutput_StockCageStockLocationName.CacheItemList.Clear()
+		APSV.DataLayer.DispatchOrder_StockCageValidate.CacheItemList.Clear()
+		APSV.DataLayer.Movement_AssetList.CacheItemList.Clear()
+		APSV.DataLayer.Movement_DispatchOrderProcessedList.CacheItemList.Clear()
+		APSV.DataLayer.Movement_DispatchPalletList.CacheItemList.Clear()
+		APSV.DataLayer.Movement_List.CacheItemList.Clear()
+		APSV.DataLayer.Movement_ReportList.CacheItemList.Clear()
+		APSV.DataLayer.Movement_StockCageAssetList.CacheItemList.Clear()
+		APSV.DataLayer.Movement_StocktakeList.CacheItemList.Clear()
+		' The return reason's own cached list is cleared in the middle of the sequence, not first.
+		' A failure in any Clear above it leaves the stale return reason list in place as well.
+		APSV.DataLayer.ReturnReason.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_AssetSerialNoList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_AuditTrail.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ByAssetID.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ByDispatchLoadID.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ByDispatchOrderID.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_CheckedInList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_CheckedInWebList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_CheckInEditor.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ConveyorList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_DestructionApprovalList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_DestructionList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_DispatchApprovalList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedSummaryList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionInProgressList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionReviewList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetDispatchDestructionList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetPendingList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetPendingSummaryList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_IsCheckedInServiceContractReq.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_List.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_MissingFileRefID.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_MoreWorkReq.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_OperativeDestructionList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_OriginalServiceContractList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ProcessingForeignAssetDecisionList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_RepatAllOwnerEmailList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_RepatAssetDecisionInProgressList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_RepatAssetDispatchDestructionList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_RepatList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_RepatriationTransferList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ServiceContractTransferList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_SimpleList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_StockLayerStockLocationEditor.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_Summary_ReportList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_UndoDispatchApprovalList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_WebAuditTrail.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderTransferLine_List.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_ItemList.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_ItemReportList.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_StockCage.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_StockCageByHandlingUnitList.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_StockCageList.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_StockCageSimpleList.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_SuggestedDispatchPallet.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_Summary.CacheItemList.Clear()
+		APSV.DataLayer.StocktakeAsset.CacheItemList.Clear()
+	End Sub
+	''' <summary>
+	''' This is the same sequence as ExpireSaveRelatedCache plus CalcInStockAsset. There is no Try
+	''' block here either, so an exception from any Clear stops the rest. The lists after the
+	''' failing one then keep their old entries while the earlier ones are already empty.
+	''' </summary>
+	Public Shared Sub ExpireDeleteRelatedCache()
+		' The order matches ExpireSaveRelatedCache from here down. That keeps the single extra
+		' line easy to spot when the two methods are compared.
+		APSV.DataLayer.Asset.CacheItemList.Clear()
+		APSV.DataLayer.Asset_DispatchOrderProcessing.CacheItemList.Clear()
+		APSV.DataLayer.Asset_DispatchPalletList.CacheItemList.Clear()
+		APSV.DataLayer.Asset_Editor.CacheItemList.Clear()
+		APSV.DataLayer.Asset_Export.CacheItemList.Clear()
+		APSV.DataLayer.Asset_List.CacheItemList.Clear()
+		APSV.DataLayer.Asset_MissingStockLocationID.CacheItemList.Clear()
+		APSV.DataLayer.Asset_OverviewList.CacheItemList.Clear()
+		APSV.DataLayer.Asset_Query.CacheItemList.Clear()
+		APSV.DataLayer.Asset_Search.CacheItemList.Clear()
+		APSV.DataLayer.Asset_StockCageList.CacheItemList.Clear()
+		APSV.DataLayer.Asset_StockTakeSearch.CacheItemList.Clear()
+		APSV.DataLayer.Asset_StocktakeSimpleSearch.CacheItemList.Clear()
+		APSV.DataLayer.AssetEvent.CacheItemList.Clear()
+		APSV.DataLayer.AssetPreCheckIn_List.CacheItemList.Clear()
+		APSV.DataLayer.AssetPreCheckInItem_ExportList.CacheItemList.Clear()
+		APSV.DataLayer.AssetPreCheckInItem_FullList.CacheItemList.Clear()
+		APSV.DataLayer.AssetPreCheckInItem_Search.CacheItemList.Clear()
+		APSV.DataLayer.AssetPreCheckInItem_SummaryList.CacheItemList.Clear()
+		APSV.DataLayer.AssetStorage_List.CacheItemList.Clear()
+		APSV.DataLayer.AssetStorage_ReportList.CacheItemList.Clear()
+		APSV.DataLayer.AssetStorage_Summary_ReportList.CacheItemList.Clear()
+		' This list is cleared only on delete. After a save, CalcInStockAsset entries stay cached,
+		' so any in-stock figures computed before the save are still served until something else
+		' clears them. Removing this line would leave delete behaving exactly like save.
+		APSV.DataLayer.CalcInStockAsset.CacheItemList.Clear()
+		APSV.DataLayer.ClientInvoiceLine_AssetActivity.CacheItemList.Clear()
+		APSV.DataLayer.ClientInvoiceLine_ReportList.CacheItemList.Clear()
+		APSV.DataLayer.ConveyorOutput.CacheItemList.Clear()
+		APSV.DataLayer.ConveyorOutput_ByStockCageStockLocationID.CacheItemList.Clear()
+		APSV.DataLayer.ConveyorOutput_StockCageStockLocationName.CacheItemList.Clear()
+		APSV.DataLayer.DispatchOrder_StockCageValidate.CacheItemList.Clear()
+		APSV.DataLayer.Movement_AssetList.CacheItemList.Clear()
+		APSV.DataLayer.Movement_DispatchOrderProcessedList.CacheItemList.Clear()
+		APSV.DataLayer.Movement_DispatchPalletList.CacheItemList.Clear()
+		APSV.DataLayer.Movement_List.CacheItemList.Clear()
+		APSV.DataLayer.Movement_ReportList.CacheItemList.Clear()
+		APSV.DataLayer.Movement_StockCageAssetList.CacheItemList.Clear()
+		APSV.DataLayer.Movement_StocktakeList.CacheItemList.Clear()
+		APSV.DataLayer.ReturnReason.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_AssetSerialNoList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_AuditTrail.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ByAssetID.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ByDispatchLoadID.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ByDispatchOrderID.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_CheckedInList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_CheckedInWebList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_CheckInEditor.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ConveyorList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_DestructionApprovalList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_DestructionList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_DispatchApprovalList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetConfirmedSummaryList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionInProgressList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetDecisionReviewList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetDispatchDestructionList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetPendingList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ForeignAssetPendingSummaryList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_IsCheckedInServiceContractReq.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_List.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_MissingFileRefID.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_MoreWorkReq.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_OperativeDestructionList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_OriginalServiceContractList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ProcessingForeignAssetDecisionList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_RepatAllOwnerEmailList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_RepatAssetDecisionInProgressList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_RepatAssetDispatchDestructionList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_RepatList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_RepatriationTransferList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_ServiceContractTransferList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_SimpleList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_StockLayerStockLocationEditor.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_Summary_ReportList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_UndoDispatchApprovalList.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderLine_WebAuditTrail.CacheItemList.Clear()
+		APSV.DataLayer.SalesOrderTransferLine_List.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_ItemList.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_ItemReportList.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_StockCage.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_StockCageByHandlingUnitList.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_StockCageList.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_StockCageSimpleList.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_SuggestedDispatchPallet.CacheItemList.Clear()
+		APSV.DataLayer.StockLocation_Summary.CacheItemList.Clear()
+		APSV.DataLayer.StocktakeAsset.CacheItemList.Clear()
+	End Sub
 
 End Class
 End Namespace

@@ -160,7 +160,7 @@ Namespace Silos.SIMIMEI_RecoveryList
         }
       End Get
     End Property
-    Public Overrides ReadOnly Property LinqParameters As List(Of SqlParameter)
+    Public ReadOnly Property LinqParameters As List(Of SqlParameter)
       Get
         Dim _List As New List(Of SqlParameter)
         _List.AddRange(SQLParameters)

@@ -101,9 +101,9 @@ Public Class API
                 ' CacheItemID above is the current tick count, which CacheExists looks up.
                 ' Timeout, expiry and row cap are read per proc on every miss, so changed settings
                 ' apply to the next load.
-                MyCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(APSV.ProcIdEnum.usp_GetSalesOrderFile)
-                MyCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(APSV.ProcIdEnum.usp_GetSalesOrderFile)
-                MyCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(APSV.ProcIdEnum.usp_GetSalesOrderFile)
+                MyCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19339)
+                MyCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19339)
+                MyCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19339)
 
                 'Get database connection & command ready
                 Dim Data As New GALROREN.Common.DAL.Framework.Connection
@@ -265,7 +265,7 @@ Public Class API
                 Cmd = New SqlClient.SqlCommand() With {
                     .Connection = Data.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(APSV.ProcIdEnum.usp_SaveSalesOrderFile),
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(19341),
                     .CommandText = MyProcResult.ProcName
                 }
 
@@ -287,7 +287,7 @@ Public Class API
                 ' Only non-web callers record the change through DBWebCacheExpiry, keyed by the
                 ' proc id.
                 If Not APSV.IsWeb Then
-                    APSV.DataLayer.DBWebCacheExpiry.Save(APSV.ProcIdEnum.usp_SaveSalesOrderFile)
+                    APSV.DataLayer.DBWebCacheExpiry.Save(19341)
                 End If
 
                 'Finalise GETwith no exceptions 
@@ -373,7 +373,7 @@ Public Class API
                 Cmd = New SqlClient.SqlCommand() With {
                                     .Connection = Data.Conn,
                                     .CommandType = CommandType.StoredProcedure,
-                                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(APSV.ProcIdEnum.usp_DeleteSalesOrderFile),
+                                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(19337),
                                     .CommandText = MyProcResult.ProcName
                                 }
 
@@ -386,7 +386,7 @@ Public Class API
                 ' As in Save, only non-web callers record the change, here under the delete proc
                 ' id.
                 If Not APSV.IsWeb Then
-                    APSV.DataLayer.DBWebCacheExpiry.Save(APSV.ProcIdEnum.usp_DeleteSalesOrderFile)
+                    APSV.DataLayer.DBWebCacheExpiry.Save(19337)
                 End If
 
                 'Finalise GETwith no exceptions 

@@ -114,9 +114,9 @@ Public Class API
 
                 'No - Load into cache new instance
                 MyCacheItem.CacheItemID = DateTime.Now.Ticks
-                MyCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(APSV.ProcIdEnum.usp_GetSalesOrderLineFile)
-                MyCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(APSV.ProcIdEnum.usp_GetSalesOrderLineFile)
-                MyCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(APSV.ProcIdEnum.usp_GetSalesOrderLineFile)
+                MyCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19830)
+                MyCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19830)
+                MyCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19830)
 
                 'Get database connection & command ready
                 Dim Data As New GALROREN.Common.DAL.Framework.Connection

@@ -76,7 +76,7 @@ Namespace Silos.SalesOrderLine_ApproveDispatch
           result.Finalise(listID, startTicks)
 
         Catch sqlError As SqlException
-          result.Finalise(listID, startTicks, sqlError:=sqlError)
+          result.Finalise(listID, startTicks, sqlException:=sqlError)
         Catch anything As Exception
           result.Finalise(listID, startTicks, exception:=anything)
         Finally

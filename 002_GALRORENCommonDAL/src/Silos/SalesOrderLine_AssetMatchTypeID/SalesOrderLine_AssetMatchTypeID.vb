@@ -127,17 +127,17 @@ Public Class API
     CI.RootDisplayName = "SalesOrderLine_AssetMatchTypeID"
 
     Dim compositeUsername As String = Nothing
-    Helpers.APSV.LastActivityDateTime = Date.Now()
+    Common.Helpers.APSV.LastActivityDateTime = Date.Now()
 
     Try
       ' On the web, a call without WebUID returns without querying or touching the cache.
-      If Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue Then
+      If Common.Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue Then
         CI.Finalise(Nothing, Nothing, Nothing, Nothing, Nothing, True)
         Return CI
       End If
 
       If WebUID.HasValue Then
-        Dim webCI As Framework.CacheItem = Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
+        Dim webCI As Framework.CacheItem = Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
         If Not webCI.Success Then
           CI.Finalise(compositeUsername, Nothing, webCI.ExtendedErrorMessage, Nothing, Nothing, False)
           Return CI
@@ -188,9 +188,9 @@ Public Class API
       If CI.MasterData Is Nothing Then
         ' The ID comes from the clock, so calls within the same tick get the same ID.
         CI.CacheItemID = Date.Now.Ticks
-        CI.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.WebCacheItemID._SalesOrderLine_AssetMatchTypeID)
-        CI.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.WebCacheItemID._SalesOrderLine_AssetMatchTypeID)
-        CI.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.WebCacheItemID._SalesOrderLine_AssetMatchTypeID)
+        CI.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20346)
+        CI.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20346)
+        CI.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20346)
 
         Dim DB As New Framework.Connection
         Dim comm As SqlClient.SqlCommand
@@ -202,7 +202,7 @@ Public Class API
         CI.Parameters = CI.SQLParameters
 
         Try
-          Helpers.APSV.ShowDALHourGlass?.Invoke()
+          Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
           If Not DB.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
             Throw New Exception(DB.ConnectionError)
           End If
@@ -250,12 +250,12 @@ Public Class API
       End If
 
       ' Also runs for cache hits, so a reused truncated result is reported on every call.
-      If CI.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(CI)
+      If CI.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(CI)
 
       Return CI
     Finally
       ' Runs on every return, including the early ones before the hourglass was shown.
-      Helpers.APSV.HideDALHourGlass?.Invoke()
+      Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
 
   End Function

@@ -33,7 +33,7 @@ Public Class API
     Dim params As New List(Of SqlClient.SqlParameter)
     Dim compositeUsername As String = Nothing
 
-    Helpers.APSV.LastActivityDateTime = Date.Now()
+    Common.Helpers.APSV.LastActivityDateTime = Date.Now()
 
     Try
       Dim PR As New Framework.ProcResult With {
@@ -43,7 +43,7 @@ Public Class API
                  .ProcType = Enums.ProcType.PROCESS
                }
 
-      Helpers.APSV.ShowDALHourGlass?.Invoke()
+      Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
       Dim DB As New Framework.Connection
       Dim comm As New SqlClient.SqlCommand
@@ -57,7 +57,7 @@ Public Class API
         comm.Connection = DB.Conn
         comm.CommandType = CommandType.StoredProcedure
         ' An override of 0 is passed straight through. In SqlClient that means no time limit.
-        comm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.WebCacheItemID._SalesOrderLine_AssetReportStatusID))
+        comm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Common.Helpers.APSV.DataLayer.GetQueryTimeout(19951))
         comm.CommandText = PR.ProcName
         comm.Parameters.AddRange(params.ToArray)
 
@@ -69,7 +69,7 @@ Public Class API
         comm.ExecuteNonQuery()
 
         ' Only off the web, and only after the procedure completed without an exception.
-        If Not Helpers.APSV.IsWeb Then Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(Constants.Enums.WebCacheItemID._SalesOrderLine_AssetReportStatusID)
+        If Not Common.Helpers.APSV.IsWeb Then Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(19951)
 
         PR.Finalise(compositeUsername, procResultTicks, Nothing, Nothing, Nothing, False)
 
@@ -82,14 +82,14 @@ Public Class API
         PR.Information = _infoMessage
         If comm.Connection IsNot Nothing Then RemoveHandler comm.Connection.InfoMessage, AddressOf Proc_InfoMessage
         ' Related cache is expired whether or not the procedure succeeded.
-        Silos.CacheExpiry.ExpireProcessRelatedCache()
+        CacheExpiry.ExpireProcessRelatedCache()
         DB.CloseConn()
         DB.Dispose()
       End Try
 
       Return PR
     Finally
-      Helpers.APSV.HideDALHourGlass?.Invoke()
+      Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
   End Function
   Private Sub Proc_InfoMessage(sender As Object, e As SqlClient.SqlInfoMessageEventArgs)

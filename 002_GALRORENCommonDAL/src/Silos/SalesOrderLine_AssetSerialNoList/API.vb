@@ -46,12 +46,12 @@ Namespace Silos.SalesOrderLine_AssetSerialNoList
             Try
 
                 'Remove all expired cache items
-                For Each item In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
+                For Each item As CacheItem In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
                     CacheItemList.TryTake(item)
                 Next
 
                 'Get cached item with the highest expiry
-                For Each item In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)
+                For Each item As CacheItem In CacheItemList.OrderByDescending(Function(i) i.ExpiryDateTime)
                     ' Capped results are matched through GeneralHelpers.ExactMatch, uncapped ones
                     ' through VB string equality, where Nothing and an empty string compare equal.
                     If item.IsMaxRows Then

@@ -106,11 +106,11 @@ Namespace Silos.SalesOrderLine_ByDispatchLoadID
                     useItem.CacheItemID = DateTime.Now.Ticks
 
                     'Set Timeout.
-                    useItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(ProcsEnum.usp_GetSalesOrderLine_ByDispatchLoadID)
-                    useItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(ProcsEnum.usp_GetSalesOrderLine_ByDispatchLoadID)
+                    useItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20741)
+                    useItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20741)
                     ' When MaxRows is Nothing the comparison below is never True, so nothing is
                     ' truncated.
-                    useItem.MaxRows = APSV.DataLayer.GetMaxRows(ProcsEnum.usp_GetSalesOrderLine_ByDispatchLoadID)
+                    useItem.MaxRows = APSV.DataLayer.GetMaxRows(20741)
 
                     'Connection to the database
                     Dim con As New DAL.Framework.Connection

@@ -151,9 +151,9 @@ Namespace Silos.SalesOrderLine_CheckInEditor
             cache.Finalise(userName, procStarted)
 
           Catch ex As SqlException
-            cache.Finalise(userName, procStarted, sqlEx:=ex)
+            cache.Finalise(userName, procStarted, sqlException:=ex)
           Catch ex As Exception
-            cache.Finalise(userName, procStarted, ex:=ex)
+            cache.Finalise(userName, procStarted, exception:=ex)
           Finally
             dbConnection?.CloseConn()
             dbConnection.Dispose()

@@ -28,7 +28,7 @@ Namespace Silos.SalesOrderLine_CheckInEditor
     ReadOnly Property SQLParameters As List(Of SqlParameter)
       Get
         Return New List(Of SqlParameter) From {
-          ParameterHelper.CreateParameter("SalesOrderLineID", Data.SqlDbType.Int, Data.ParameterDirection.Input, SalesOrderLineID)}
+          ParameterHelper.CreateParameter("SalesOrderLineID", SqlDbType.Int, ParameterDirection.Input, SalesOrderLineID)}
       End Get
     End Property
 

@@ -92,9 +92,9 @@ Namespace Silos.SalesOrderLine_CheckInPhoto
           result.Finalise(userName, procStarted)
 
         Catch ex As SqlException
-          result.Finalise(userName, procStarted, sqlEx:=ex)
+          result.Finalise(userName, procStarted, sqlException:=ex)
         Catch ex As Exception
-          result.Finalise(userName, procStarted, ex:=ex)
+          result.Finalise(userName, procStarted, exception:=ex)
         Finally
           ' Set in Finally so that messages gathered before an error are still returned with the
           ' result.

@@ -54,7 +54,7 @@ Public Class API
 
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.CacheType.SalesOrderLine_ClearConveyor)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22109)
                 cmd.CommandText = pr.ProcName
                 cmd.Parameters.AddRange(parameters.ToArray())
 
@@ -66,14 +66,14 @@ Public Class API
                 cmd.ExecuteNonQuery()
 
                 ' Only non-web runs save the expiry for this cache type.
-                If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(Enums.CacheType.SalesOrderLine_ClearConveyor)
+                If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(22109)
 
                 pr.Finalise(values, t)
 
             Catch ex As SqlException
-                pr.Finalise(values, t, sqlEX:=ex)
+                pr.Finalise(values, t, sqlException:=ex)
             Catch ex As Exception
-                pr.Finalise(values, t, ex:=ex)
+                pr.Finalise(values, t, exception:=ex)
             Finally
                 ' Set in Finally so server messages gathered before a failure are still returned
                 ' with the error.

@@ -1,11 +1,9 @@
-#If APSV Then
 Imports GALROREN.Common.DAL.Helpers
 
 Namespace Silos.SalesOrderLine_ClearLastForeignAssetDecisionByUID
 
     ''' <summary>
-    ''' This class is compiled only when the APSV symbol is defined. In builds without it the type
-    ''' does not exist, so any call to ExpireProcessRelatedCache must sit under the same condition.
+    ''' Clears the caches a cleared foreign-asset decision makes stale.
     ''' </summary>
     Public Class CacheExpiry
 
@@ -234,4 +232,3 @@ Namespace Silos.SalesOrderLine_ClearLastForeignAssetDecisionByUID
     End Class
 
 End Namespace
-#End If

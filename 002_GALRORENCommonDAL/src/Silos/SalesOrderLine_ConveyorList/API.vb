@@ -93,9 +93,9 @@ Namespace Silos.SalesOrderLine_ConveyorList
         'Check if need to query the DB
         If qResult.MasterData Is Nothing Then
           qResult.CacheItemID = Date.Now.Ticks
-          qResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(ProcType.GET_TABLE)
-          qResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(ProcType.GET_TABLE)
-          qResult.MaxRows = APSV.DataLayer.GetMaxRows(ProcType.GET_TABLE)
+          qResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19850)
+          qResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19850)
+          qResult.MaxRows = APSV.DataLayer.GetMaxRows(19850)
 
           Dim db As New Framework.Connection
           Dim proc As SqlClient.SqlCommand

@@ -79,7 +79,7 @@ Namespace Silos.SalesOrderLine_DeleteIncorrectCheckIn
           With proc
             .Connection = db.Conn
             .CommandType = CommandType.StoredProcedure
-            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.ProcType.PROCESS)
+            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20922)
             .CommandText = result.ProcName
             .Parameters.AddRange(qParams.ToArray)
           End With
@@ -95,7 +95,7 @@ Namespace Silos.SalesOrderLine_DeleteIncorrectCheckIn
 
           ' Only reached when the procedure completes without throwing, and only outside web mode.
           If Not APSV.IsWeb Then
-            APSV.DataLayer.DBWebCacheExpiry.Save(Enums.ProcType.PROCESS)
+            APSV.DataLayer.DBWebCacheExpiry.Save(20922)
           End If
 
           result.Finalise(colNames, appStarted)

@@ -10,7 +10,7 @@ Public Class CacheItem
     Public ReadOnly Property SQLParameters() As List(Of SqlParameter)
         Get
             Return New List(Of SqlParameter) From {
-Common.DAL.Helpers.ParameterHelper.CreateParameter("SalesOrderID", Data.SqlDbType.Int, Data.ParameterDirection.Input, SalesOrderID)}
+Common.DAL.Helpers.ParameterHelper.CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, SalesOrderID)}
         End Get
     End Property
     ''' <summary>

@@ -15,9 +15,9 @@ Public Class CacheItem
             ' Built fresh on every read, since a SqlParameter can belong to only one command's
             ' collection.
             Return New List(Of SqlParameter) From {
-                Common.DAL.Helpers.ParameterHelper.CreateParameter("AssetTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, AssetTypeID),
-                Common.DAL.Helpers.ParameterHelper.CreateParameter("FilterAssetModelID", Data.SqlDbType.Int, Data.ParameterDirection.Input, FilterAssetModelID),
-                Common.DAL.Helpers.ParameterHelper.CreateParameter("ClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ClientID)
+                Common.DAL.Helpers.ParameterHelper.CreateParameter("AssetTypeID", SqlDbType.Int, ParameterDirection.Input, AssetTypeID),
+                Common.DAL.Helpers.ParameterHelper.CreateParameter("FilterAssetModelID", SqlDbType.Int, ParameterDirection.Input, FilterAssetModelID),
+                Common.DAL.Helpers.ParameterHelper.CreateParameter("ClientID", SqlDbType.Int, ParameterDirection.Input, ClientID)
                 }
         End Get
     End Property

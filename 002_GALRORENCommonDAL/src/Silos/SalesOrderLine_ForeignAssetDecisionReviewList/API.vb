@@ -126,7 +126,7 @@ Public Class API
 					Dim ProfileID As Long = DateTime.Now.Ticks
 					.Parameters = .SQLParameters
 					Try
-						If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass()
+						If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass.Invoke()
 						' A failed open is thrown so that Finalise records ConnectionError.
 						If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
 
@@ -169,7 +169,7 @@ Public Class API
 
 				' The handler runs every time a capped entry is served, including from cache.
 				If .IsMaxRows Then
-					If APSV.HandleDALIsMaxRows IsNot Nothing Then APSV.HandleDALIsMaxRows(obj)
+					If APSV.HandleDALIsMaxRows IsNot Nothing Then APSV.HandleDALIsMaxRows.Invoke(obj)
 				End If
 
 				Return .ApplyLinq(
@@ -187,7 +187,7 @@ Public Class API
 
 		Finally
 			' Runs on every path, including the early return on failure.
-			If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass()
+			If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass.Invoke()
 		End Try
 	End Function
 

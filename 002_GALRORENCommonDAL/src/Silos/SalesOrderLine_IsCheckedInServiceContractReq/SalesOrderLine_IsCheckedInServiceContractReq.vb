@@ -65,19 +65,19 @@ Public Class CacheItem
     Public ReadOnly Property SQLParameters As List(Of SqlParameter)
         Get
             Return New List(Of SqlParameter) From {
-                                            ParameterHelper.CreateParameter("CheckedInDateFrom", Data.SqlDbType.Date, ParameterDirection.Input, CheckedInDateFrom),
-                                            ParameterHelper.CreateParameter("CheckedInDateTo", Data.SqlDbType.Date, ParameterDirection.Input, CheckedInDateTo),
-                                            ParameterHelper.CreateParameter("AssetModelID", Data.SqlDbType.Int, ParameterDirection.Input, AssetModelID),
-                                            ParameterHelper.CreateParameter("AssetSerialNo", Data.SqlDbType.VarChar, ParameterDirection.Input, AssetSerialNo),
-                                            ParameterHelper.CreateParameter("AssetTypeID", Data.SqlDbType.Int, ParameterDirection.Input, AssetTypeID),
-                                            ParameterHelper.CreateParameter("BadgeClientID", Data.SqlDbType.Int, ParameterDirection.Input, BadgeClientID),
-                                            ParameterHelper.CreateParameter("ConsignmentClientID", Data.SqlDbType.Int, ParameterDirection.Input, ConsignmentClientID),
-                                            ParameterHelper.CreateParameter("LabelClientID", Data.SqlDbType.Int, ParameterDirection.Input, LabelClientID),
-                                            ParameterHelper.CreateParameter("ManufacturerID", Data.SqlDbType.Int, ParameterDirection.Input, ManufacturerID),
-                                            ParameterHelper.CreateParameter("ManufactureYearFrom", Data.SqlDbType.Int, ParameterDirection.Input, ManufactureYearFrom),
-                                            ParameterHelper.CreateParameter("ManufactureYearTo", Data.SqlDbType.Int, ParameterDirection.Input, ManufactureYearTo),
-                                            ParameterHelper.CreateParameter("StockCageStockLocationName", Data.SqlDbType.VarChar, ParameterDirection.Input, StockCageStockLocationName),
-                                            ParameterHelper.CreateParameter("ReturnReasonID", Data.SqlDbType.Int, ParameterDirection.Input, ReturnReasonID)
+                                            ParameterHelper.CreateParameter("CheckedInDateFrom", SqlDbType.Date, ParameterDirection.Input, CheckedInDateFrom),
+                                            ParameterHelper.CreateParameter("CheckedInDateTo", SqlDbType.Date, ParameterDirection.Input, CheckedInDateTo),
+                                            ParameterHelper.CreateParameter("AssetModelID", SqlDbType.Int, ParameterDirection.Input, AssetModelID),
+                                            ParameterHelper.CreateParameter("AssetSerialNo", SqlDbType.VarChar, ParameterDirection.Input, AssetSerialNo),
+                                            ParameterHelper.CreateParameter("AssetTypeID", SqlDbType.Int, ParameterDirection.Input, AssetTypeID),
+                                            ParameterHelper.CreateParameter("BadgeClientID", SqlDbType.Int, ParameterDirection.Input, BadgeClientID),
+                                            ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, ConsignmentClientID),
+                                            ParameterHelper.CreateParameter("LabelClientID", SqlDbType.Int, ParameterDirection.Input, LabelClientID),
+                                            ParameterHelper.CreateParameter("ManufacturerID", SqlDbType.Int, ParameterDirection.Input, ManufacturerID),
+                                            ParameterHelper.CreateParameter("ManufactureYearFrom", SqlDbType.Int, ParameterDirection.Input, ManufactureYearFrom),
+                                            ParameterHelper.CreateParameter("ManufactureYearTo", SqlDbType.Int, ParameterDirection.Input, ManufactureYearTo),
+                                            ParameterHelper.CreateParameter("StockCageStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, StockCageStockLocationName),
+                                            ParameterHelper.CreateParameter("ReturnReasonID", SqlDbType.Int, ParameterDirection.Input, ReturnReasonID)
                                                                                         }
         End Get
     End Property

@@ -143,7 +143,7 @@ Namespace Silos.SalesOrderLine_OperativeDestructionList
 
 					Catch exc As Exception
 
-						result.Finalise(connectionString, ProcStartTimeTicks, exc:=exc)
+						result.Finalise(connectionString, ProcStartTimeTicks, exception:=exc)
 
 					Finally
 						conn.CloseConn()

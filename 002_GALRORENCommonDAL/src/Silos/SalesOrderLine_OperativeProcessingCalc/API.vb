@@ -83,7 +83,7 @@ Namespace Silos.SalesOrderLine_OperativeProcessingCalc
 
 				Catch exc As Exception
 
-					result.Finalise(connectionString, ProcStartTimeTicks, exc:=exc)
+					result.Finalise(connectionString, ProcStartTimeTicks, exception:=exc)
 
 				Finally
 

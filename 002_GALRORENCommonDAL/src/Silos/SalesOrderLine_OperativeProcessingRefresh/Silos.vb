@@ -23,7 +23,7 @@ Namespace Silos.SalesOrderLine_OperativeProcessingRefresh
 
       Dim sqlParameters As New List(Of SqlParameter)
       Dim errMess As String = Nothing
-      Helpers.APSV.LastActivityDateTime = Date.Now
+      Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
       Try
         Dim res As New Framework.ProcResult With {
@@ -33,7 +33,7 @@ Namespace Silos.SalesOrderLine_OperativeProcessingRefresh
           .ProcType = Constants.Enums.ProcType.PROCESS
         }
 
-        Helpers.APSV.ShowDALHourGlass?.Invoke()
+        Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
         Dim conn As New Framework.Connection
         Dim sqlCmd As New SqlCommand
@@ -45,7 +45,7 @@ Namespace Silos.SalesOrderLine_OperativeProcessingRefresh
           sqlCmd.Connection = conn.Conn
           sqlCmd.CommandType = CommandType.StoredProcedure
           ' A caller timeout takes precedence; Nothing falls back to the configured value.
-          sqlCmd.CommandTimeout = If(OverrideQueryTimeout, Helpers.APSV.DataLayer.GetQueryTimeout(19274))
+          sqlCmd.CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(19274))
           sqlCmd.CommandText = res.ProcName
           sqlCmd.Parameters.AddRange(sqlParameters.ToArray)
 
@@ -78,7 +78,7 @@ Namespace Silos.SalesOrderLine_OperativeProcessingRefresh
 
       Finally
         ' Hides the hourglass on every path, including when building the result throws.
-        Helpers.APSV.HideDALHourGlass?.Invoke()
+        Common.Helpers.APSV.HideDALHourGlass?.Invoke()
       End Try
     End Function
 
@@ -129,7 +129,7 @@ Namespace Silos.SalesOrderLine_OperativeSummarySubTotalList
       IOCacheItem.RootName = "SalesOrderLine_OperativeSummarySubTotalList"
       IOCacheItem.RootDisplayName = "SalesOrderLine_OperativeSummarySubTotalList"
       Dim errMess As String = Nothing
-      Helpers.APSV.LastActivityDateTime = Date.Now
+      Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
       Try
         'clear expired cache entries
@@ -141,19 +141,19 @@ Namespace Silos.SalesOrderLine_OperativeSummarySubTotalList
         For Each item In (From ci In CacheItemList Order By ci.ExpiryDateTime Descending)
           'match exact iteration
           If item.IsMaxRows Then
-            If Not Helpers.GeneralHelpers.ExactMatch(item.DateFrom, DateFrom) OrElse Not Helpers.GeneralHelpers.ExactMatch(item.DateTo, DateTo) OrElse Not Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) OrElse Not Helpers.GeneralHelpers.ExactMatch(item.AssetTypeID, AssetTypeID) OrElse Not Helpers.GeneralHelpers.ExactMatch(item.ConsignmentClientID, ConsignmentClientID) OrElse Not Helpers.GeneralHelpers.ExactMatch(item.ProcessedByUID, ProcessedByUID) OrElse Not Helpers.GeneralHelpers.ExactMatch(item.ServiceContractID, ServiceContractID) OrElse Not Helpers.GeneralHelpers.ExactMatch(item.UserRoleID, UserRoleID) Then Continue For
+            If Not Common.Helpers.GeneralHelpers.ExactMatch(item.DateFrom, DateFrom) OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.DateTo, DateTo) OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.AssetTypeID, AssetTypeID) OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.ConsignmentClientID, ConsignmentClientID) OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.ProcessedByUID, ProcessedByUID) OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.ServiceContractID, ServiceContractID) OrElse Not Common.Helpers.GeneralHelpers.ExactMatch(item.UserRoleID, UserRoleID) Then Continue For
             IOCacheItem = item
             GoTo __DataPresent
           End If
 
           'match grouped iterations
-          If Helpers.GeneralHelpers.ExactMatch(item.DateFrom, DateFrom) AndAlso Helpers.GeneralHelpers.ExactMatch(item.DateTo, DateTo) Then
-            If item.AssetModelID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) Then
-              If item.AssetTypeID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(item.AssetTypeID, AssetTypeID) Then
-                If item.ConsignmentClientID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(item.ConsignmentClientID, ConsignmentClientID) Then
-                  If item.ProcessedByUID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(item.ProcessedByUID, ProcessedByUID) Then
-                    If item.ServiceContractID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(item.ServiceContractID, ServiceContractID) Then
-                      If item.UserRoleID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(item.UserRoleID, UserRoleID) Then
+          If Common.Helpers.GeneralHelpers.ExactMatch(item.DateFrom, DateFrom) AndAlso Common.Helpers.GeneralHelpers.ExactMatch(item.DateTo, DateTo) Then
+            If item.AssetModelID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) Then
+              If item.AssetTypeID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.AssetTypeID, AssetTypeID) Then
+                If item.ConsignmentClientID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.ConsignmentClientID, ConsignmentClientID) Then
+                  If item.ProcessedByUID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.ProcessedByUID, ProcessedByUID) Then
+                    If item.ServiceContractID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.ServiceContractID, ServiceContractID) Then
+                      If item.UserRoleID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.UserRoleID, UserRoleID) Then
                         IOCacheItem = item
                         GoTo __DataPresent
                       End If
@@ -170,9 +170,9 @@ __DataPresent:
         'get & cache data
         If IOCacheItem.MasterData Is Nothing Then
           IOCacheItem.CacheItemID = Date.Now.Ticks
-          IOCacheItem.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(18049)
-          IOCacheItem.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(18049)
-          IOCacheItem.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(18049)
+          IOCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(18049)
+          IOCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(18049)
+          IOCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(18049)
 
           Dim conn As New Framework.Connection
           Dim sqlCmd As SqlCommand
@@ -182,7 +182,7 @@ __DataPresent:
           IOCacheItem.Parameters = IOCacheItem.SQLParameters
           Try
 
-            Helpers.APSV.ShowDALHourGlass?.Invoke()
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
             If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(conn.ConnectionError)
 
@@ -226,12 +226,12 @@ __DataPresent:
         End If
 
         ' The handler fires for capped cache hits as well as for new fetches.
-        If IOCacheItem.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(IOCacheItem)
+        If IOCacheItem.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(IOCacheItem)
         ' The rows are filtered locally because a cached entry may be broader than the request.
         Return IOCacheItem.ApplyLinq(AssetModelID, AssetTypeID, ConsignmentClientID, ProcessedByUID, ServiceContractID, UserRoleID)
 
       Finally
-        Helpers.APSV.HideDALHourGlass?.Invoke()
+        Common.Helpers.APSV.HideDALHourGlass?.Invoke()
       End Try
     End Function
 

@@ -116,9 +116,9 @@ Public Class API
             If [Get].MasterData Is Nothing Then
 
                 [Get].CacheItemID = Date.Now.Ticks
-                [Get].QueryTimeout = APSV.DataLayer.GetQueryTimeout(DataLayer.CACHEITEMS.SALESORDERLINE_PROCESSINGCHECKINPHOTOLIST)
-                [Get].CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(DataLayer.CACHEITEMS.SALESORDERLINE_PROCESSINGCHECKINPHOTOLIST)
-                [Get].MaxRows = APSV.DataLayer.GetMaxRows(DataLayer.CACHEITEMS.SALESORDERLINE_PROCESSINGCHECKINPHOTOLIST)
+                [Get].QueryTimeout = APSV.DataLayer.GetQueryTimeout(19235)
+                [Get].CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19235)
+                [Get].MaxRows = APSV.DataLayer.GetMaxRows(19235)
 
                 Dim cn As New Connection
                 Dim cmd As SqlCommand

@@ -127,7 +127,7 @@ Public Class API
                 newItem.Parameters = newItem.SQLParameters
 
                 Try
-                    If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass()
+                    If APSV.ShowDALHourGlass IsNot Nothing Then APSV.ShowDALHourGlass.Invoke()
 
                     If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                         Throw New Exception(conn.ConnectionError)
@@ -213,7 +213,7 @@ Public Class API
 
         Finally
             ' Runs on every exit, including cache hits where the hourglass was never shown.
-            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass()
+            If APSV.HideDALHourGlass IsNot Nothing Then APSV.HideDALHourGlass.Invoke()
         End Try
 
     End Function

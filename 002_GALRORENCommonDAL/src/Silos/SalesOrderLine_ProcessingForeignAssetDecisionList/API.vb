@@ -122,9 +122,9 @@ Namespace Silos.SalesOrderLine_ProcessingForeignAssetDecisionList
 				If CacheItem.MasterData Is Nothing Then
 					' Tick values give each new item its ID, which CacheExists looks up.
 					CacheItem.CacheItemID = Date.Now.Ticks
-					CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(EntityID.SalesOrderLine_ProcessingForeignAssetDecisionList)
-					CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(EntityID.SalesOrderLine_ProcessingForeignAssetDecisionList)
-					CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(EntityID.SalesOrderLine_ProcessingForeignAssetDecisionList)
+					CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20486)
+					CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20486)
+					CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20486)
 					Dim Conn As New Connection
 					Dim Cmd As SqlCommand
 					Dim TableAdapter As New SqlDataAdapter

@@ -2,9 +2,10 @@ Imports System.Collections.Concurrent
 Imports Microsoft.Data.SqlClient
 Imports GALROREN.Common.DAL.Framework
 Imports GALROREN.Common.Helpers
+Imports GALROREN.Common.DAL.Helpers
 
 Namespace Silos.SalesOrderLine_ProcessingSummaryList
-Public Class API
+Partial Public Class API
 
 
 	Private ReadOnly _appDbCredentials As AppDBCredentials
@@ -192,6 +193,17 @@ Public Class API
 		End Try
 
 	End Function
+
+
+
+' <summary>
+' Caches stored-procedure results per filter combination in this instance's collection. Callers
+' get filtered copies; the cached tables themselves are never filtered.
+' </summary>
+
+
+    
+
 
 
 End Class

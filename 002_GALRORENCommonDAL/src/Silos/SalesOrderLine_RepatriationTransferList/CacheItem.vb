@@ -7,7 +7,7 @@ Namespace Silos.SalesOrderLine_RepatriationTransferList
     ''' One cached transfer-list query: its fifteen filter values, which API.Get compares with later
     ''' requests, plus the base cache state.
     ''' </summary>
-    Public Class CacheItem
+    Partial Public Class CacheItem
         Inherits Framework.CacheItem
 
         Public Property AssetModelID As Integer?

@@ -6,101 +6,15 @@ Namespace Silos.SalesOrderLine_RepatriationTransferList
   ''' Cache entry for the repatriation transfer list. Its properties are the stored-procedure inputs
   ''' and also the filter values for ApplyLinq.
   ''' </summary>
-  Public Class CacheItem
+  Partial Public Class CacheItem
     Inherits GALROREN.Common.DAL.Framework.CacheItem
 
 #Region " Properties "
-    Public Property AssetModelID() As Integer?
-    Public Property AssetSerialNo() As String
-    Public Property AssetTypeID() As Integer?
-    Public Property CurrentSalesOrderID() As Integer?
-    Public Property CurrentServiceContractID() As Integer?
-    Public Property FilterAssetStatusID() As Integer?
-    ''' <summary>
-    ''' A plain Boolean, so unlike the nullable inputs it cannot mean "not supplied". False is the
-    ''' neutral value for ApplyLinq.
-    ''' </summary>
-    Public Property IsNotPendingTransfer() As Boolean
-    Public Property LocationID() As Integer?
-    Public Property ManufacturerID() As Integer?
-    Public Property OwnerClientID() As Integer?
-    Public Property SalesOrderID() As Integer?
-    Public Property StockCageStockLocationName() As String
-    Public Property ConsignmentClientID() As Integer?
-    Public Property HandlingUnitStockLocationName() As String
-    Public Property CriticalFailureCategoryID() As Integer?
 #End Region
 
 #Region " Methods "
-    ''' <summary>
-    ''' Builds a new list on every read, with one input parameter for every property. The names and
-    ''' types must match the stored procedure's parameters.
-    ''' </summary>
-    Public ReadOnly Property SQLParameters() As List(Of Microsoft.Data.SqlClient.SqlParameter)
-      Get
-        Dim params As New List(Of Microsoft.Data.SqlClient.SqlParameter)
 
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("AssetModelID", SqlDbType.Int, ParameterDirection.Input, AssetModelID))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("AssetSerialNo", SqlDbType.VarChar, ParameterDirection.Input, AssetSerialNo))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("AssetTypeID", SqlDbType.Int, ParameterDirection.Input, AssetTypeID))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("CurrentSalesOrderID", SqlDbType.Int, ParameterDirection.Input, CurrentSalesOrderID))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("CurrentServiceContractID", SqlDbType.Int, ParameterDirection.Input, CurrentServiceContractID))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("FilterAssetStatusID", SqlDbType.Int, ParameterDirection.Input, FilterAssetStatusID))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("IsNotPendingTransfer", SqlDbType.Bit, ParameterDirection.Input, IsNotPendingTransfer))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("LocationID", SqlDbType.Int, ParameterDirection.Input, LocationID))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("ManufacturerID", SqlDbType.Int, ParameterDirection.Input, ManufacturerID))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("OwnerClientID", SqlDbType.Int, ParameterDirection.Input, OwnerClientID))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, SalesOrderID))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("StockCageStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, StockCageStockLocationName))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, ConsignmentClientID))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("HandlingUnitStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, HandlingUnitStockLocationName))
-        params.Add(GALROREN.Common.DAL.Helpers.ParameterHelper.CreateParameter("CriticalFailureCategoryID", SqlDbType.Int, ParameterDirection.Input, CriticalFailureCategoryID))
 
-        Return params
-      End Get
-    End Property
-    ''' <summary>
-    ''' Always a fresh copy of SQLParameters, so it always holds fifteen entries and the Count check
-    ''' in ApplyLinq is always true.
-    ''' </summary>
-    Public ReadOnly Property LinqParameters() As List(Of Microsoft.Data.SqlClient.SqlParameter)
-      Get
-        Dim params As New List(Of Microsoft.Data.SqlClient.SqlParameter)
-
-        params.AddRange(Me.SQLParameters)
-
-        Return params
-      End Get
-    End Property
-
-    Public Sub New()
-      MyBase.New()
-    End Sub
-
-    ''' <summary>
-    ''' ApplyLinq clones through this constructor by position, so the argument order must stay in
-    ''' step with that call.
-    ''' </summary>
-    Public Sub New(ByVal AssetModelID As Integer?, ByVal AssetSerialNo As String, ByVal AssetTypeID As Integer?, ByVal CurrentSalesOrderID As Integer?, ByVal CurrentServiceContractID As Integer?, ByVal FilterAssetStatusID As Integer?, ByVal IsNotPendingTransfer As Boolean, ByVal LocationID As Integer?, ByVal ManufacturerID As Integer?, ByVal OwnerClientID As Integer?, ByVal SalesOrderID As Integer?, ByVal StockCageStockLocationName As String, ByVal ConsignmentClientID As Integer?, ByVal HandlingUnitStockLocationName As String, ByVal CriticalFailureCategoryID As Integer?)
-      MyBase.New()
-
-      Me.AssetModelID = AssetModelID
-      Me.AssetSerialNo = AssetSerialNo
-      Me.AssetTypeID = AssetTypeID
-      Me.CurrentSalesOrderID = CurrentSalesOrderID
-      Me.CurrentServiceContractID = CurrentServiceContractID
-      Me.FilterAssetStatusID = FilterAssetStatusID
-      Me.IsNotPendingTransfer = IsNotPendingTransfer
-      Me.LocationID = LocationID
-      Me.ManufacturerID = ManufacturerID
-      Me.OwnerClientID = OwnerClientID
-      Me.SalesOrderID = SalesOrderID
-      Me.StockCageStockLocationName = StockCageStockLocationName
-      Me.ConsignmentClientID = ConsignmentClientID
-      Me.HandlingUnitStockLocationName = HandlingUnitStockLocationName
-      Me.CriticalFailureCategoryID = CriticalFailureCategoryID
-
-    End Sub
 
     ''' ----------------------------------------------------------------------------
     ''' <summary>

@@ -188,7 +188,7 @@ Public Class API
                 Catch sqlex As SqlException
                     method.Finalise(userName, procStartTime, sqlException:=sqlex)
                 Catch ex As Exception
-                    method.Finalise(userName, procStartTime, ApplicationException:=ex)
+                    method.Finalise(userName, procStartTime, exception:=ex)
                 Finally
                     methodConn?.CloseConn()
                     methodConn.Dispose()
@@ -299,7 +299,7 @@ Public Class API
             Catch sqlex As SqlException
                 Result.Finalise(userName, procStartTime, sqlException:=sqlex)
             Catch ex As Exception
-                Result.Finalise(userName, procStartTime, ApplicationException:=ex)
+                Result.Finalise(userName, procStartTime, exception:=ex)
             Finally
                 ' Set on every path, so messages raised before a failure are kept with the error.
                 Result.Information = _infoMessage

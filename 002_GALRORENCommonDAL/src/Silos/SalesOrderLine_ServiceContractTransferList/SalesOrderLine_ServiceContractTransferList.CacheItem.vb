@@ -35,19 +35,19 @@ Public Class CacheItem
 		Get
 			Return New List(Of Microsoft.Data.SqlClient.SqlParameter) From
 			{ 
-				Helpers.ParameterHelper.CreateParameter("AssetModelID", Data.SqlDbType.Int, Data.ParameterDirection.Input, AssetModelID),
-				Helpers.ParameterHelper.CreateParameter("AssetSerialNo", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, AssetSerialNo),
-				Helpers.ParameterHelper.CreateParameter("AssetTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, AssetTypeID),
-				Helpers.ParameterHelper.CreateParameter("ConsignmentClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ConsignmentClientID),
-				Helpers.ParameterHelper.CreateParameter("CurrentSalesOrderID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CurrentSalesOrderID),
-				Helpers.ParameterHelper.CreateParameter("CurrentServiceContractID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CurrentServiceContractID),
-				Helpers.ParameterHelper.CreateParameter("FilterAssetStatusID", Data.SqlDbType.Int, Data.ParameterDirection.Input, FilterAssetStatusID),
-				Helpers.ParameterHelper.CreateParameter("IsNotPendingTransfer", Data.SqlDbType.Bit, Data.ParameterDirection.Input, IsNotPendingTransfer),
-				Helpers.ParameterHelper.CreateParameter("LocationID", Data.SqlDbType.Int, Data.ParameterDirection.Input, LocationID),
-				Helpers.ParameterHelper.CreateParameter("ManufacturerID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ManufacturerID),
-				Helpers.ParameterHelper.CreateParameter("SalesOrderID", Data.SqlDbType.Int, Data.ParameterDirection.Input, SalesOrderID),
-				Helpers.ParameterHelper.CreateParameter("StockCageStockLocationName", Data.SqlDbType.VarChar, Data.ParameterDirection.Input, StockCageStockLocationName),
-				Helpers.ParameterHelper.CreateParameter("CriticalFailureCategoryID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CriticalFailureCategoryID)
+				Helpers.ParameterHelper.CreateParameter("AssetModelID", SqlDbType.Int, ParameterDirection.Input, AssetModelID),
+				Helpers.ParameterHelper.CreateParameter("AssetSerialNo", SqlDbType.VarChar, ParameterDirection.Input, AssetSerialNo),
+				Helpers.ParameterHelper.CreateParameter("AssetTypeID", SqlDbType.Int, ParameterDirection.Input, AssetTypeID),
+				Helpers.ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, ConsignmentClientID),
+				Helpers.ParameterHelper.CreateParameter("CurrentSalesOrderID", SqlDbType.Int, ParameterDirection.Input, CurrentSalesOrderID),
+				Helpers.ParameterHelper.CreateParameter("CurrentServiceContractID", SqlDbType.Int, ParameterDirection.Input, CurrentServiceContractID),
+				Helpers.ParameterHelper.CreateParameter("FilterAssetStatusID", SqlDbType.Int, ParameterDirection.Input, FilterAssetStatusID),
+				Helpers.ParameterHelper.CreateParameter("IsNotPendingTransfer", SqlDbType.Bit, ParameterDirection.Input, IsNotPendingTransfer),
+				Helpers.ParameterHelper.CreateParameter("LocationID", SqlDbType.Int, ParameterDirection.Input, LocationID),
+				Helpers.ParameterHelper.CreateParameter("ManufacturerID", SqlDbType.Int, ParameterDirection.Input, ManufacturerID),
+				Helpers.ParameterHelper.CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, SalesOrderID),
+				Helpers.ParameterHelper.CreateParameter("StockCageStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, StockCageStockLocationName),
+				Helpers.ParameterHelper.CreateParameter("CriticalFailureCategoryID", SqlDbType.Int, ParameterDirection.Input, CriticalFailureCategoryID)
 			}
 		End Get
 	End Property

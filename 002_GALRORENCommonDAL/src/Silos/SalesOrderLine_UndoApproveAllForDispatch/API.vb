@@ -52,7 +52,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
             Dim Frontend_Guid As String = Nothing
 
             ' Set before any work, so even a call that fails counts as activity.
-            Helpers.APSV.LastActivityDateTime = Date.Now
+            Common.Helpers.APSV.LastActivityDateTime = Date.Now
             ' Errors before the inner Try, such as in building parameters, propagate to the
             ' caller, but this outer Finally still hides the hourglass.
             Try
@@ -85,7 +85,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
                 }
 
                 'Trigger DAL hourglass events
-                Helpers.APSV.ShowDALHourGlass?.Invoke()
+                Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
                 'Open the connection
                 Dim conn = New Connection
@@ -103,7 +103,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
                     'Load properties
                     command.Connection = conn.Conn
                     command.CommandType = CommandType.StoredProcedure
-                    command.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(20200)
+                    command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20200)
                     command.CommandText = proc.ProcName
                     command.Parameters.AddRange(params.ToArray)
 
@@ -117,7 +117,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
                     command.ExecuteNonQuery()
 
                     'Expire Caching
-                    If Not Helpers.APSV.IsWeb Then Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20200)
+                    If Not Common.Helpers.APSV.IsWeb Then Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20200)
 
                     'Complete the proc
                     proc.Finalise(Frontend_Guid, commandTickCount)
@@ -126,7 +126,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
                     ' SqlException must stay ahead of the general Catch, since the first matching
                     ' clause wins. Neither catch rethrows, so failures in this block reach the
                     ' caller only through the returned ProcResult.
-                    proc.Finalise(Frontend_Guid, commandTickCount, sqlEx:=ex)
+                    proc.Finalise(Frontend_Guid, commandTickCount, sqlException:=ex)
                 Catch ex As Exception
                     proc.Finalise(Frontend_Guid, commandTickCount,, ex)
                 Finally
@@ -149,7 +149,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
             Finally
 
                 'Trigger DAL hourglass events
-                Helpers.APSV.HideDALHourGlass?.Invoke()
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 
             End Try
 

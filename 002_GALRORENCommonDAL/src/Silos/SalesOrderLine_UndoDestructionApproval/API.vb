@@ -64,7 +64,7 @@ Public Class API
 
                 sqlCommand.Connection = conn.Conn
                 sqlCommand.CommandType = CommandType.StoredProcedure
-                sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(CacheID.SalesOrderLine_UndoDestructionApproval)
+                sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20284)
                 sqlCommand.CommandText = pr.ProcName
 
                 sqlCommand.Parameters.AddRange(spParameters.ToArray)
@@ -75,16 +75,16 @@ Public Class API
                 sqlCommand.ExecuteNonQuery()
 
                 ' Reached only when the procedure succeeded, and only outside the web host.
-                If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(CacheID.SalesOrderLine_UndoDestructionApproval)
+                If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(20284)
 
                 pr.Finalise(primaryKeyName, startTicks)
 
             Catch exSql As SqlException
                 ' SqlException must be caught before Exception, or server errors would lose their
                 ' SQL-specific handling.
-                pr.Finalise(primaryKeyName, startTicks, exSql:=exSql)
+                pr.Finalise(primaryKeyName, startTicks, sqlException:=exSql)
             Catch ex As Exception
-                pr.Finalise(primaryKeyName, startTicks, ex:=ex)
+                pr.Finalise(primaryKeyName, startTicks, exception:=ex)
 
             Finally
                 pr.Information = _infoMessage

@@ -80,7 +80,7 @@ Public Class API
                     'setup command
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DBWebCacheExpiry.CacheExpiryTypes.SalesOrderLine)
+                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21411)
                     cmd.CommandText = result.ProcName
 
                     cmd.Parameters.AddRange(sqlParams.ToArray)
@@ -95,7 +95,7 @@ Public Class API
                     cmd.ExecuteNonQuery()
 
                     'apply web cache expiry
-                    If Not Common.Helpers.APSV.IsWeb Then Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(DBWebCacheExpiry.CacheExpiryTypes.SalesOrderLine)
+                    If Not Common.Helpers.APSV.IsWeb Then Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(21411)
 
                     'update auditing
                     result.Finalise(errMessage, logID, Nothing, Nothing, Nothing, False)

@@ -97,7 +97,7 @@ Namespace Silos.SalesOrderLoad_List
           Try
 
             If APSV.ShowDALHourGlass IsNot Nothing Then
-              APSV.ShowDALHourGlass()
+              APSV.ShowDALHourGlass.Invoke()
             End If
 
             If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -161,7 +161,7 @@ Namespace Silos.SalesOrderLoad_List
 
         If returnCacheItem.IsMaxRows Then
           If APSV.HandleDALIsMaxRows IsNot Nothing Then
-            APSV.HandleDALIsMaxRows(returnCacheItem)
+            APSV.HandleDALIsMaxRows.Invoke(returnCacheItem)
           End If
         End If
 
@@ -171,7 +171,7 @@ Namespace Silos.SalesOrderLoad_List
       Finally
         ' Runs on every call, including cache hits where the hourglass was never shown.
         If APSV.HideDALHourGlass IsNot Nothing Then
-          APSV.HideDALHourGlass()
+          APSV.HideDALHourGlass.Invoke()
         End If
       End Try
     End Function

@@ -39,7 +39,7 @@ Namespace Silos.SalesOrderLoad_Search
 
       Dim ResultMsg As String = Nothing
 
-      Helpers.APSV.LastActivityDateTime = Date.Now
+      Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
       Try
 
@@ -80,9 +80,9 @@ Namespace Silos.SalesOrderLoad_Search
           cacheItem.CacheItemID = DateTime.Now.Ticks
 
           ' The same key selects the timeout, the expiry and the row limit.
-          cacheItem.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(20478)
-          cacheItem.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(20478)
-          cacheItem.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(20478)
+          cacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20478)
+          cacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20478)
+          cacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20478)
 
           Dim db As New Connection
           Dim cmd As SqlCommand
@@ -96,7 +96,7 @@ Namespace Silos.SalesOrderLoad_Search
 
           Try
 
-            Helpers.APSV.ShowDALHourGlass?.Invoke()
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
             If Not db.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(db.ConnectionError)
 
@@ -167,7 +167,7 @@ Namespace Silos.SalesOrderLoad_Search
 
         ' This also fires when a truncated entry is reused from the cache.
         If cacheItem.IsMaxRows Then
-          Helpers.APSV.HandleDALIsMaxRows?.Invoke(cacheItem)
+          Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(cacheItem)
         End If
 
         ' Always returns a new table, so callers never hold the cached DataTable itself.
@@ -176,7 +176,7 @@ Namespace Silos.SalesOrderLoad_Search
       Finally
 
         ' This runs on every path, including cache hits where the hourglass was never shown.
-        Helpers.APSV.HideDALHourGlass?.Invoke()
+        Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 
       End Try
 

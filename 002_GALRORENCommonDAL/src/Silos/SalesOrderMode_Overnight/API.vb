@@ -42,7 +42,7 @@ Namespace Silos.SalesOrderMode_Overnight
       Dim _ProcParams As New List(Of SqlParameter)
       Dim ResultMsg As String = Nothing
 
-      Helpers.APSV.LastActivityDateTime = Date.Now
+      Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
       Try
 
@@ -52,7 +52,7 @@ Namespace Silos.SalesOrderMode_Overnight
         procResult.Parameters = _ProcParams
         procResult.ProcType = ProcType.PROCESS
 
-        Helpers.APSV.ShowDALHourGlass?.Invoke()
+        Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
         Dim db As New Connection
         Dim cmd As New SqlCommand
@@ -67,7 +67,7 @@ Namespace Silos.SalesOrderMode_Overnight
           cmd.CommandType = CommandType.StoredProcedure
           ' The timeout is in seconds. An override of 3600 gives 3600, and Nothing uses the
           ' configured value. In SqlClient, 0 means no limit.
-          cmd.CommandTimeout = If(OverrideQueryTimeout IsNot Nothing, CInt(OverrideQueryTimeout), Helpers.APSV.DataLayer.GetQueryTimeout(21851))
+          cmd.CommandTimeout = If(OverrideQueryTimeout IsNot Nothing, CInt(OverrideQueryTimeout), Common.Helpers.APSV.DataLayer.GetQueryTimeout(21851))
           cmd.CommandText = procResult.ProcName
           cmd.Parameters.AddRange(_ProcParams.ToArray)
 
@@ -79,7 +79,7 @@ Namespace Silos.SalesOrderMode_Overnight
           cmd.ExecuteNonQuery()
 
           ' This is skipped on failure, because an exception jumps straight to the catch blocks.
-          If Not Helpers.APSV.IsWeb Then Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(21851)
+          If Not Common.Helpers.APSV.IsWeb Then Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(21851)
 
           procResult.Finalise(ResultMsg,
                               RunOnDate,
@@ -123,7 +123,7 @@ Namespace Silos.SalesOrderMode_Overnight
 
       Finally
 
-        Helpers.APSV.HideDALHourGlass?.Invoke()
+        Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 
       End Try
 

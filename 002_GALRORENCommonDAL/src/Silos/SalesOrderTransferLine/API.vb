@@ -76,7 +76,7 @@ Namespace Silos.SalesOrderTransferLine
                                                                                 .ProcType = GALROREN.Common.DAL.Constants.Enums.ProcType.SAVE}
 
 
-                If Not GALROREN.Common.Helpers.APSV.ShowDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.ShowDALHourGlass()
+                If Not GALROREN.Common.Helpers.APSV.ShowDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.ShowDALHourGlass.Invoke()
 
                 Dim Conn As GALROREN.Common.DAL.Framework.Connection = New GALROREN.Common.DAL.Framework.Connection
                 Dim Cmd As SqlCommand
@@ -147,7 +147,7 @@ Namespace Silos.SalesOrderTransferLine
                 Return ProcResult
 
             Finally
-                If Not GALROREN.Common.Helpers.APSV.HideDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.HideDALHourGlass()
+                If Not GALROREN.Common.Helpers.APSV.HideDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.HideDALHourGlass.Invoke()
 
             End Try
 
@@ -181,7 +181,7 @@ Namespace Silos.SalesOrderTransferLine
                                                                                 .ProcType = GALROREN.Common.DAL.Constants.Enums.ProcType.DELETE}
 
 
-                If Not GALROREN.Common.Helpers.APSV.ShowDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.ShowDALHourGlass()
+                If Not GALROREN.Common.Helpers.APSV.ShowDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.ShowDALHourGlass.Invoke()
 
                 Dim Conn As GALROREN.Common.DAL.Framework.Connection = New GALROREN.Common.DAL.Framework.Connection
                 Dim Timer As Long = System.DateTime.Now.Ticks
@@ -240,7 +240,7 @@ Namespace Silos.SalesOrderTransferLine
 
             Finally
                 ' Hides the busy indicator on every path once it may have been shown.
-                If Not GALROREN.Common.Helpers.APSV.HideDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.HideDALHourGlass()
+                If Not GALROREN.Common.Helpers.APSV.HideDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.HideDALHourGlass.Invoke()
 
             End Try
 

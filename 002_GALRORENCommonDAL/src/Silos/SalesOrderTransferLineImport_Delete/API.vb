@@ -66,7 +66,7 @@ Namespace Silos.SalesOrderTransferLineImport_Delete
                                                                                 .ProcType = GALROREN.Common.DAL.Constants.Enums.ProcType.PROCESS}
 
 
-                If Not GALROREN.Common.Helpers.APSV.ShowDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.ShowDALHourGlass()
+                If Not GALROREN.Common.Helpers.APSV.ShowDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.ShowDALHourGlass.Invoke()
 
                 Dim Conn As GALROREN.Common.DAL.Framework.Connection = New GALROREN.Common.DAL.Framework.Connection
                 Dim Cmd As New SqlCommand
@@ -140,7 +140,7 @@ Namespace Silos.SalesOrderTransferLineImport_Delete
             Finally
                 ' The outer Finally hides the busy indicator on every path once it may have been
                 ' shown.
-                If Not GALROREN.Common.Helpers.APSV.HideDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.HideDALHourGlass()
+                If Not GALROREN.Common.Helpers.APSV.HideDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.HideDALHourGlass.Invoke()
 
             End Try
 

@@ -66,7 +66,7 @@ Namespace Silos.SalesOrderTransferLineImport_Validate
                                                                                 .ProcType = GALROREN.Common.DAL.Constants.Enums.ProcType.PROCESS}
 
 
-                If Not GALROREN.Common.Helpers.APSV.ShowDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.ShowDALHourGlass()
+                If Not GALROREN.Common.Helpers.APSV.ShowDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.ShowDALHourGlass.Invoke()
 
                 Dim Conn As GALROREN.Common.DAL.Framework.Connection = New GALROREN.Common.DAL.Framework.Connection
                 Dim Cmd As New SqlCommand
@@ -133,7 +133,7 @@ Namespace Silos.SalesOrderTransferLineImport_Validate
                 Return ProcResult
 
             Finally
-                If Not GALROREN.Common.Helpers.APSV.HideDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.HideDALHourGlass()
+                If Not GALROREN.Common.Helpers.APSV.HideDALHourGlass Is Nothing Then GALROREN.Common.Helpers.APSV.HideDALHourGlass.Invoke()
 
             End Try
 

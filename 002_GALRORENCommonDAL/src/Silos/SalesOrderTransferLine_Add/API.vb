@@ -41,7 +41,7 @@ Public Class API
     Dim proc As Framework.ProcResult
     Dim params As New List(Of SqlClient.SqlParameter)
     Dim processName As String = Nothing
-    Helpers.APSV.LastActivityDateTime = DateTime.Now
+    Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
     Try
 
@@ -50,7 +50,7 @@ Public Class API
 
       Dim procName As String = "usp_ProcessSalesOrderTransferLine_Add"
       proc = New Framework.ProcResult With {.ProcName = procName, .RootName = "SalesOrderTransferLine_Add", .Parameters = params, .ProcType = Constants.Enums.ProcType.PROCESS}
-      Helpers.APSV.ShowDALHourGlass?.Invoke()
+      Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
       Using connection As New DAL.Framework.Connection
         Dim command As New SqlClient.SqlCommand
         ' Taken before the connection opens, so the recorded time includes connecting. Ticks are
@@ -64,14 +64,14 @@ Public Class API
           command.CommandType = CommandType.StoredProcedure
           ' The same number goes to GetQueryTimeout and DBWebCacheExpiry.Save, so change both
           ' together.
-          command.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(18752)
+          command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(18752)
           command.CommandText = proc.ProcName
           command.Parameters.AddRange(params.ToArray)
           _infoMessage = New System.Text.StringBuilder()
           AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
           command.ExecuteNonQuery()
-          If Not Helpers.APSV.IsWeb Then
-            Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(18752)
+          If Not Common.Helpers.APSV.IsWeb Then
+            Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(18752)
           End If
           proc.Finalise(processName, executeStart, Nothing, Nothing, Nothing, False)
         Catch ex As SqlClient.SqlException
@@ -94,7 +94,7 @@ Public Class API
       Return proc
 
     Finally
-      Helpers.APSV.HideDALHourGlass?.Invoke()
+      Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
 
   End Function

@@ -7,38 +7,7 @@ Namespace Silos.SalesOrderTransferLine_Add
 ''' Clears the same set of cached lists as the Commit and Delete versions. A list added to one of
 ''' them likely belongs in all three.
 ''' </summary>
-Public Class CacheExpiry
-  Public Shared Sub ExpireProcessRelatedCache()
-    APSV.DataLayer.Asset_DispatchOrderProcessing.CacheItemList.Clear()
-    APSV.DataLayer.Asset_Search.CacheItemList.Clear()
-    APSV.DataLayer.Asset_StockTakeSearch.CacheItemList.Clear()
-    APSV.DataLayer.Asset_StocktakeSimpleSearch.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrder.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrder_Add.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrder_List.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrder_Report.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrder_SalesOrderLoadList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrder_Search.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_AssetSerialNoList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_AuditTrail.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_ByAssetID.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_CheckInEditor.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_DestructionApprovalList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_InvalidServiceContractList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_List.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_OperativeDestructionList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_OriginalServiceContractList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_QuarantineList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_RepatAssetDecisionReviewList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_RepatriationTransferList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_ServiceContractTransferList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_SimpleList.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_StockLayerStockLocationEditor.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderLine_WebAuditTrail.CacheItemList.Clear()
-    APSV.DataLayer.SalesOrderTransferLine_List.CacheItemList.Clear()
-    APSV.DataLayer.ServiceContract_BySalesOrderID.CacheItemList.Clear()
-  End Sub
+Partial Public Class CacheExpiry
 End Class
 End Namespace
 
@@ -170,7 +139,7 @@ Namespace Silos.SalesOrderTransferLine_Commit
 ''' committed, which covers assets, sales orders, lines, transfer lines and service contracts. Each
 ''' list is emptied outright, so the next read of any of them goes back to the database.
 ''' </summary>
-Public Class CacheExpiry
+Partial Public Class CacheExpiry
   Public Shared Sub ExpireProcessRelatedCache()
     APSV.DataLayer.Asset_DispatchOrderProcessing.CacheItemList.Clear()
     APSV.DataLayer.Asset_Search.CacheItemList.Clear()

@@ -5,13 +5,15 @@ Imports GALROREN.Common.Helpers
 Imports Microsoft.Data.SqlClient
 Imports System.Collections.Concurrent
 Imports System.Text
+Imports GALROREN.Common.Constants
+Imports Microsoft.Data
 
 Namespace Silos.SalesOrderTransferLine_AddAllRepatriation
 ''' <summary>
 ''' Runs the procedure that adds all repatriation transfer lines to a sales order, using the
 ''' optional filters.
 ''' </summary>
-Public Class API
+Partial Public Class API
 
 	Private ReadOnly _appDbCredentials As AppDBCredentials
 	Private _infoMessage As StringBuilder
@@ -162,6 +164,19 @@ Public Class API
 		' are still returned through the Finally block.
 		_infoMessage.AppendLine(e.Message)
 	End Sub
+
+
+' <summary>
+' Runs usp_ProcessSalesOrderTransferLine_AddAllRepatriation, which takes no parameters. The
+' outcome comes back in a ProcResult rather than as a thrown exception.
+' </summary>
+
+#Region " Constructor + Private Vars"
+
+#End Region
+
+
+
 
 End Class
 End Namespace

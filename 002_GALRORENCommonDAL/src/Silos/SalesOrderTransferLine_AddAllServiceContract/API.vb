@@ -53,7 +53,7 @@ Public Class API
     Dim proc As Framework.ProcResult
     Dim params As New List(Of SqlClient.SqlParameter)
     Dim processName As String = Nothing
-    Helpers.APSV.LastActivityDateTime = DateTime.Now
+    Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
     Try
 
@@ -76,7 +76,7 @@ Public Class API
       proc = New Framework.ProcResult With {.ProcName = procName, .RootName = "SalesOrderTransferLine_AddAllServiceContract", .Parameters = params, .ProcType = Constants.Enums.ProcType.PROCESS}
       ' Shown only once the parameters are built. The outer Finally hides it again even if an
       ' exception escapes.
-      Helpers.APSV.ShowDALHourGlass?.Invoke()
+      Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
       Using connection As New DAL.Framework.Connection
         Dim command As New SqlClient.SqlCommand
         ' Taken before the connection opens, so the recorded time includes connecting. Ticks are
@@ -90,7 +90,7 @@ Public Class API
           command.CommandType = CommandType.StoredProcedure
           ' The same number goes to GetQueryTimeout and DBWebCacheExpiry.Save, so change both
           ' together.
-          command.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(19076)
+          command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19076)
           command.CommandText = proc.ProcName
           command.Parameters.AddRange(params.ToArray)
           ' Recreated for each run, so messages from an earlier call on this instance are not
@@ -100,8 +100,8 @@ Public Class API
           command.ExecuteNonQuery()
           ' Saved only after the procedure returns without error and only outside the web host.
           ' Any exception skips this step.
-          If Not Helpers.APSV.IsWeb Then
-            Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(19076)
+          If Not Common.Helpers.APSV.IsWeb Then
+            Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(19076)
           End If
           proc.Finalise(processName, executeStart, Nothing, Nothing, Nothing, False)
         Catch ex As SqlClient.SqlException
@@ -124,7 +124,7 @@ Public Class API
       Return proc
 
     Finally
-      Helpers.APSV.HideDALHourGlass?.Invoke()
+      Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
 
   End Function

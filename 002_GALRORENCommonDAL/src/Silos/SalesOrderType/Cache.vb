@@ -71,9 +71,9 @@ Namespace Silos.SalesOrderType
                 If cacheItem.MasterData Is Nothing Then
                     ' The load time in ticks serves as the item's ID, which CacheExists looks up.
                     cacheItem.CacheItemID = DateTime.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(MessageID.BusinessObject_SalesOrderType)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(MessageID.BusinessObject_SalesOrderType)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(MessageID.BusinessObject_SalesOrderType)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18956)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18956)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(18956)
 
                     ' we need to load it
                     Dim conn As New Framework.Connection

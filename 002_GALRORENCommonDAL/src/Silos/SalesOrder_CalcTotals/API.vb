@@ -70,7 +70,7 @@ Namespace Silos.SalesOrder_CalcTotals
           ' Catch, so an error here reaches the caller.
           currentUsername = currentUserresult.Data.Rows(0).Field(Of String)(DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
           ' The role id comes from the same user row and is checked against the SalesOrder table.
-          currentUserresult = APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(Constants.Enums.Table.SalesOrder, currentUserresult.Data.Rows(0).Field(Of Integer)(DBUser_DALSecurity.Fields.USERROLEID))
+          currentUserresult = APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, currentUserresult.Data.Rows(0).Field(Of Integer)(DBUser_DALSecurity.Fields.USERROLEID))
           If Not currentUserresult.Success Then
             result.Finalise(currentUsername, Nothing, currentUserresult.ExtendedErrorMessage, Nothing, Nothing, False)
             Return result

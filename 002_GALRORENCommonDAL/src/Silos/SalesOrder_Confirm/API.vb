@@ -31,7 +31,7 @@ Public Class API
 
         Dim sqlParameters As New List(Of SqlParameter)
         Dim cmdTimeOutErrorMessage As String = Nothing
-        Helpers.APSV.LastActivityDateTime = Date.Now
+        Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
         Try
             sqlParameters.Add(Helpers.ParameterHelper.CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, SalesOrderID))
@@ -39,7 +39,7 @@ Public Class API
 
             oProcResult = New Framework.ProcResult() With {.ProcName = "usp_ProcessSalesOrder_Confirm", .RootName = "SalesOrder_Confirm", .Parameters = sqlParameters, .ProcType = Enums.ProcType.PROCESS}
 
-            Helpers.APSV.ShowDALHourGlass?.Invoke
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke
 
             Dim SQLConnection As New Framework.Connection
             Dim sqlCommand As New SqlCommand
@@ -54,7 +54,7 @@ Public Class API
 
                 sqlCommand.Connection = SQLConnection.Conn
                 sqlCommand.CommandType = CommandType.StoredProcedure
-                sqlCommand.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(16320)
+                sqlCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16320)
                 sqlCommand.CommandText = oProcResult.ProcName
                 sqlCommand.Parameters.AddRange(sqlParameters.ToArray)
                 ' A new builder for each run keeps messages from earlier calls out of this result.
@@ -63,7 +63,7 @@ Public Class API
 
                 sqlCommand.ExecuteNonQuery()
 
-                If Not Helpers.APSV.IsWeb Then Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(16320)
+                If Not Common.Helpers.APSV.IsWeb Then Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(16320)
 
                 oProcResult.Finalise(cmdTimeOutErrorMessage, startTicks, Nothing, Nothing, Nothing, False)
             Catch ex As SqlException
@@ -86,7 +86,7 @@ Public Class API
 
         Finally
             ' The outer Finally hides the busy indicator even when building the parameters throws.
-            Helpers.APSV.HideDALHourGlass?.Invoke
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke
         End Try
 
         Return oProcResult

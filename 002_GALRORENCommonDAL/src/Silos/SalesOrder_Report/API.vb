@@ -55,7 +55,7 @@ Namespace Silos.SalesOrder_Report
             Dim BatchCommandText As String = Nothing
 
             ' Recorded on every call, cache hits included.
-            Helpers.APSV.LastActivityDateTime = Date.Now
+            Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
             Try
 

@@ -47,7 +47,7 @@ Namespace Silos.SalesOrder_SalesOrderLoadID
             Dim BatchCommandText As String = Nothing
             Dim r As ProcResult
 
-            Helpers.APSV.LastActivityDateTime = Date.Now
+            Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
             Try
 

@@ -149,12 +149,12 @@ Namespace Silos.ServiceContract
             ' never enters the cache.
             CacheItemList.Add(gcri)
 
-            gcri.Finalise(InternalDebugText, startedTick, rowsAffected:=Nothing, ex:=Nothing, sqlex:=Nothing, timeOut:=False)
+            gcri.Finalise(InternalDebugText, startedTick, exception:=Nothing, sqlException:=Nothing)
 
           Catch sqlex As SqlException
-            gcri.Finalise(InternalDebugText, startedTick, rowsAffected:=Nothing, ex:=Nothing, sqlex:=sqlex, timeOut:=False)
+            gcri.Finalise(InternalDebugText, startedTick, exception:=Nothing, sqlException:=sqlex)
           Catch ex As Exception
-            gcri.Finalise(InternalDebugText, startedTick, rowsAffected:=Nothing, ex:=ex, sqlex:=Nothing, timeOut:=False)
+            gcri.Finalise(InternalDebugText, startedTick, exception:=ex, sqlException:=Nothing)
           Finally
             'Ensure the connection is closed
             If conn IsNot Nothing Then
@@ -256,9 +256,9 @@ Namespace Silos.ServiceContract
           pr.Finalise(InternalDebugText, startedTick) 'ok
 
         Catch sqlex As SqlException
-          pr.Finalise(InternalDebugText, startedTick, sqlEx:=sqlex)
+          pr.Finalise(InternalDebugText, startedTick, sqlException:=sqlex)
         Catch ex As Exception
-          pr.Finalise(InternalDebugText, startedTick, ex:=ex)
+          pr.Finalise(InternalDebugText, startedTick, exception:=ex)
         Finally
           ' This runs in Finally, so related cache is expired even when the save failed or the
           ' connection never opened.
@@ -330,9 +330,9 @@ Namespace Silos.ServiceContract
           pr.Finalise(InternalDebugText, startedTick) 'ok
 
         Catch sqlex As SqlException
-          pr.Finalise(InternalDebugText, startedTick, sqlEx:=sqlex)
+          pr.Finalise(InternalDebugText, startedTick, sqlException:=sqlex)
         Catch ex As Exception
-          pr.Finalise(InternalDebugText, startedTick, ex:=ex)
+          pr.Finalise(InternalDebugText, startedTick, exception:=ex)
         Finally
           ' As with Save, related cache is expired whether or not the delete succeeded.
           CacheExpiry.ExpireDeleteRelatedCache()

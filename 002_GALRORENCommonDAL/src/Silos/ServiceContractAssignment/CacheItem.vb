@@ -1,12 +1,14 @@
 Imports Microsoft.Data
 Imports GALROREN.Common.DAL.Helpers
+Imports Microsoft.Data.SqlClient
+Imports GALROREN.Common.DAL.Framework
 
 Namespace Silos.ServiceContractAssignment
 
    ''' <summary>
    ''' Cache entry for one assignment read, keyed by ServiceContractAssignmentID.
    ''' </summary>
-   Public Class CacheItem
+   Partial Public Class CacheItem
       Inherits Framework.CacheItem
 
       ''' <summary>
@@ -46,6 +48,19 @@ Namespace Silos.ServiceContractAssignment
       Public Sub New(Optional ServiceContractAssignmentID As Integer? = Nothing)
          Me.ServiceContractAssignmentID = ServiceContractAssignmentID
       End Sub
+
+
+    ' <summary>
+    ' Cache entry for a single assignment ID, which is the only parameter sent to the procedure.
+    ' </summary>
+
+
+
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
 
    End Class
 End Namespace

@@ -38,7 +38,7 @@ Public Class API
     Dim parameters As New List(Of SqlParameter)
     Dim fullProcName As String = Nothing
 
-    Helpers.APSV.LastActivityDateTime = DateTime.Now
+    Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
     Try
       parameters.Add(Helpers.ParameterHelper.CreateParameter("ServiceContractID", SqlDbType.Int, ParameterDirection.Input, ServiceContractID))
@@ -54,7 +54,7 @@ Public Class API
       End With
 
       ' Hidden in the outer Finally, so the hour glass is cleared on every path.
-      Helpers.APSV.ShowDALHourGlass?.Invoke()
+      Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
       Dim oConn As New Connection
       Dim cmd As New SqlCommand
@@ -69,7 +69,7 @@ Public Class API
         cmd.Connection = oConn.Conn
         cmd.CommandType = CommandType.StoredProcedure
         ' This timeout key matches the key saved to DBWebCacheExpiry below.
-        cmd.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(19548)
+        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19548)
         cmd.CommandText = ProcResult.ProcName
 
         cmd.Parameters.AddRange(parameters.ToArray)
@@ -81,8 +81,8 @@ Public Class API
 
         cmd.ExecuteNonQuery()
         ' Reached only when the procedure succeeded, and skipped in the web host.
-        If Not Helpers.APSV.IsWeb Then
-          Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(19548)
+        If Not Common.Helpers.APSV.IsWeb Then
+          Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(19548)
         End If
         ProcResult.Finalise(fullProcName, StartTicks)
       Catch sqlError As SqlException
@@ -102,7 +102,7 @@ Public Class API
 
       Return ProcResult
     Finally
-      Helpers.APSV.HideDALHourGlass?.Invoke()
+      Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
   End Function
 

@@ -37,7 +37,7 @@ Public Class API
     Dim parameters As New List(Of SqlParameter)
     Dim fullProcName As String = Nothing
 
-    Helpers.APSV.LastActivityDateTime = DateTime.Now
+    Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
     Try
       parameters.Add(Helpers.ParameterHelper.CreateParameter("ServiceContractID", SqlDbType.Int, ParameterDirection.Input, ServiceContractID))
@@ -53,7 +53,7 @@ Public Class API
       End With
 
       ' Hidden in the outer Finally, so the hour glass is cleared on every path.
-      Helpers.APSV.ShowDALHourGlass?.Invoke()
+      Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
       Dim oConn As New Connection
       Dim cmd As New SqlCommand
@@ -67,7 +67,7 @@ Public Class API
 
         cmd.Connection = oConn.Conn
         cmd.CommandType = CommandType.StoredProcedure
-        cmd.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(19550)
+        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19550)
         cmd.CommandText = ProcResult.ProcName
 
         cmd.Parameters.AddRange(parameters.ToArray)
@@ -98,7 +98,7 @@ Public Class API
 
       Return ProcResult
     Finally
-      Helpers.APSV.HideDALHourGlass?.Invoke()
+      Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
   End Function
 

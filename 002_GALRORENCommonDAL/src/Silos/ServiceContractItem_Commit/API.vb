@@ -39,7 +39,7 @@ Public Class API
     Dim parameters As New List(Of SqlParameter)
     Dim fullProcName As String = Nothing
 
-    Helpers.APSV.LastActivityDateTime = DateTime.Now
+    Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
     Try
       parameters.Add(Helpers.ParameterHelper.CreateParameter("IsRemove", SqlDbType.Bit, ParameterDirection.Input, IsRemove))
@@ -56,7 +56,7 @@ Public Class API
       End With
 
       ' Hidden in the outer Finally, so the hour glass is cleared on every path.
-      Helpers.APSV.ShowDALHourGlass?.Invoke()
+      Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
       Dim oConn As New Connection
       Dim cmd As New SqlCommand
@@ -71,7 +71,7 @@ Public Class API
         cmd.Connection = oConn.Conn
         cmd.CommandType = CommandType.StoredProcedure
         ' This timeout key matches the key saved to DBWebCacheExpiry below.
-        cmd.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(20339)
+        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20339)
         cmd.CommandText = ProcResult.ProcName
 
         cmd.Parameters.AddRange(parameters.ToArray)
@@ -83,8 +83,8 @@ Public Class API
 
         cmd.ExecuteNonQuery()
         ' Reached only when the procedure succeeded, and skipped in the web host.
-        If Not Helpers.APSV.IsWeb Then
-          Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20339)
+        If Not Common.Helpers.APSV.IsWeb Then
+          Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20339)
         End If
         ProcResult.Finalise(fullProcName, StartTicks)
       Catch sqlError As SqlException
@@ -104,7 +104,7 @@ Public Class API
 
       Return ProcResult
     Finally
-      Helpers.APSV.HideDALHourGlass?.Invoke()
+      Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
   End Function
 

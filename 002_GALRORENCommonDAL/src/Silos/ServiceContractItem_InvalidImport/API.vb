@@ -5,13 +5,14 @@ Imports System.Data
 Imports System.Linq
 Imports GALROREN.Common.DAL.Constants
 Imports GALROREN.Common.Helpers
+Imports GALROREN.Common.DAL.Helpers
 
 Namespace Silos.ServiceContractItem_InvalidImport
 ''' <summary>
 ''' Returns invalid imported items for a contract, reusing cached copies until expiry and capping
 ''' rows.
 ''' </summary>
-Public Class API
+Partial Public Class API
 
   Private ReadOnly _appDbCredentials As AppDBCredentials
   Friend Property CacheItemList As BlockingCollection(Of CacheItem) = New BlockingCollection(Of CacheItem)
@@ -43,7 +44,7 @@ Public Class API
 
     'A a relative indication of when the last API DataLayer activity took place. 
     'This does not check the activity of GALROREN.Common.DAL.RS_User_SalesOrder... APIs!
-    Helpers.APSV.LastActivityDateTime = DateTime.Now
+    Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
     Try
       'Expiry Check..
@@ -76,9 +77,9 @@ Public Class API
         'Cache not found - so first time, so get the data...
         resultItem.CacheItemID = DateTime.Now.Ticks
         ' Timeout, expiry and row limit share one key, so they are configured together.
-        resultItem.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(19545)
-        resultItem.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(19545)
-        resultItem.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(19545)
+        resultItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19545)
+        resultItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19545)
+        resultItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(19545)
 
         Dim oConn As New Connection
         Dim cmd As SqlCommand
@@ -89,7 +90,7 @@ Public Class API
         resultItem.Parameters = resultItem.SQLParameters
 
         Try
-          Helpers.APSV.ShowDALHourGlass?.Invoke()
+          Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
           'Open Database
           If Not oConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(oConn.ConnectionError)
 
@@ -134,13 +135,27 @@ Public Class API
       End If
 
       ' This also runs on cache hits, so every call returning a truncated list raises it.
-      If resultItem.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(resultItem)
+      If resultItem.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(resultItem)
       Return resultItem
     Finally
       ' This also runs on cache hits, where the hour glass was never shown.
-      Helpers.APSV.HideDALHourGlass?.Invoke()
+      Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
   End Function
+
+
+	' <summary>
+	' One cache of invalid import rows per ServiceContractID. Get returns a matching cached entry,
+	' or loads a new one through the stored procedure.
+	' </summary>
+
+		' Cache Store
+
+
+
+
+
+
 
 End Class
 End Namespace

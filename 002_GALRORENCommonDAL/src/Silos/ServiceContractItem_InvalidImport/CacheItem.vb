@@ -24,7 +24,7 @@ Namespace Silos.ServiceContractItem_InvalidImport
 			Get
 
 				Return New List(Of SqlParameter) From {
-				ParameterHelper.CreateParameter("ServiceContractID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ServiceContractID)
+				ParameterHelper.CreateParameter("ServiceContractID", SqlDbType.Int, ParameterDirection.Input, ServiceContractID)
 			}
 
 

@@ -26,9 +26,9 @@ Namespace Silos.ServiceContractItem_List
 			Get
 
 				Return New List(Of SqlParameter) From {
-				ParameterHelper.CreateParameter("ServiceContractID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ServiceContractID),
-				ParameterHelper.CreateParameter("IsActive", Data.SqlDbType.Bit, Data.ParameterDirection.Input, IsActive),
-				ParameterHelper.CreateParameter("IsNotActive", Data.SqlDbType.Bit, Data.ParameterDirection.Input, IsNotActive)
+				ParameterHelper.CreateParameter("ServiceContractID", SqlDbType.Int, ParameterDirection.Input, ServiceContractID),
+				ParameterHelper.CreateParameter("IsActive", SqlDbType.Bit, ParameterDirection.Input, IsActive),
+				ParameterHelper.CreateParameter("IsNotActive", SqlDbType.Bit, ParameterDirection.Input, IsNotActive)
 			}
 
 

@@ -151,11 +151,11 @@ Namespace Silos.ServiceContractItem_ValidImport
 
 					Catch sqlEx As SqlException
 
-						cacheItemToLoad.Finalise(errMessage, timerStartTicks, sqlEx:=sqlEx)
+						cacheItemToLoad.Finalise(errMessage, timerStartTicks, sqlException:=sqlEx)
 
 					Catch ex As Exception
 
-						cacheItemToLoad.Finalise(errMessage, timerStartTicks, ex:=ex)
+						cacheItemToLoad.Finalise(errMessage, timerStartTicks, exception:=ex)
 
 					Finally
 

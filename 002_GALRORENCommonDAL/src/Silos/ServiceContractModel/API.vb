@@ -129,7 +129,7 @@ Namespace Silos.ServiceContractModel
 
           Catch ex As Exception
 
-            cacheEntry.Finalise(err, timeStarted, ex:=ex)
+            cacheEntry.Finalise(err, timeStarted, exception:=ex)
 
           Finally
 
@@ -202,7 +202,7 @@ Namespace Silos.ServiceContractModel
           p.Finalise(err, timeStarted, SqlException:=sqlex)
 
         Catch ex As Exception
-          p.Finalise(err, timeStarted, ex:=ex)
+          p.Finalise(err, timeStarted, exception:=ex)
         Finally
 
           ' In Finally, so the related caches are cleared even when the save fails.
@@ -252,7 +252,7 @@ Namespace Silos.ServiceContractModel
           p.Finalise(err, timeStarted, SqlException:=sqlex)
 
         Catch ex As Exception
-          p.Finalise(err, timeStarted, ex:=ex)
+          p.Finalise(err, timeStarted, exception:=ex)
         Finally
 
           ' In Finally, so the related caches are cleared even when the delete fails.

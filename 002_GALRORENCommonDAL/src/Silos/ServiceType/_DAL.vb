@@ -22,7 +22,7 @@ Namespace Silos.ServiceType
         }
       End Get
     End Property
-    Public Overrides ReadOnly Property LinqParameters As List(Of SqlParameter)
+    Public ReadOnly Property LinqParameters As List(Of SqlParameter)
       Get
         Dim _List As New List(Of SqlParameter)
         _List.AddRange(SQLParameters)

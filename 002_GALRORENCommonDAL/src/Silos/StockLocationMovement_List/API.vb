@@ -182,7 +182,7 @@ Public Class API
 				Try
 
 					If APSV.ShowDALHourGlass IsNot Nothing Then
-						APSV.ShowDALHourGlass()
+						APSV.ShowDALHourGlass.Invoke()
 					End If
 
 					If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -250,7 +250,7 @@ Public Class API
 				' Runs for every truncated result, whether it came from the database or from the
 				' cache.
 				If APSV.HandleDALIsMaxRows IsNot Nothing Then
-					APSV.HandleDALIsMaxRows(returnData)
+					APSV.HandleDALIsMaxRows.Invoke(returnData)
 				End If
 			End If
 
@@ -263,7 +263,7 @@ Public Class API
 			' Runs on every call, including cache hits and early returns, though the hourglass is
 			' shown only when the database is queried.
 			If APSV.HideDALHourGlass IsNot Nothing Then
-				APSV.HideDALHourGlass()
+				APSV.HideDALHourGlass.Invoke()
 			End If
 
 		End Try

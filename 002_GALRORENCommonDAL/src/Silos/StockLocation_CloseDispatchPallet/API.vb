@@ -91,7 +91,7 @@ Public Class API
 
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.CodeRefType.CodeRefID_20622)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20622)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
 
@@ -106,7 +106,7 @@ Public Class API
                 cmd.ExecuteNonQuery()
 
                 ' Only non-web callers save the expiry marker for this code ref.
-                If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(Enums.CodeRefType.CodeRefID_20622)
+                If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(20622)
 
                 result.Finalise(CacheKey, start, Nothing, Nothing, Nothing, False)
 

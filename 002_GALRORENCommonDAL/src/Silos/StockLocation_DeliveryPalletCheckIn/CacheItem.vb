@@ -28,7 +28,7 @@ Namespace Silos.StockLocation_DeliveryPalletCheckIn
             End Get
         End Property
 
-        Public Overrides ReadOnly Property LinqParameters As List(Of SqlParameter)
+        Public ReadOnly Property LinqParameters As List(Of SqlParameter)
             Get
                 'This list enables the cached list to be re-filtered manually outside of this class if required
                 'For instance, if several dropdowns are sharing the same data source, only one actual call to the DB occurs, i.e. one dropdown filters it initially with its criteria, 

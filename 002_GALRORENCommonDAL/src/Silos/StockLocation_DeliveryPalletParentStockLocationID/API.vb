@@ -92,7 +92,7 @@ Public Class API
 
           dCmd.Connection = cn.Conn
           dCmd.CommandType = CommandType.StoredProcedure
-          dCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(SilosCacheExpiry.StockLocation_DeliveryPalletParentStockLocationID)
+          dCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20239)
           dCmd.CommandText = cp.ProcName
           dCmd.Parameters.AddRange(cpx.ToArray)
 
@@ -103,7 +103,7 @@ Public Class API
 
           ' Only non-web callers record the cache expiry through DBWebCacheExpiry.
           If Not APSV.IsWeb Then
-            GALROREN.Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(SilosCacheExpiry.StockLocation_DeliveryPalletParentStockLocationID)
+            GALROREN.Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20239)
           End If
 
           cp.Finalise(compositeUserName, StartTime, Nothing, Nothing, Nothing, False)

@@ -65,9 +65,9 @@ Namespace Silos.StockLocation_DispatchPallet
 
           'set the filters and order for the cache item
           Result.CacheItemID = Date.Now.Ticks
-          Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(SilosTypeEnum.StockLocation_DispatchPallet)
-          Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(SilosTypeEnum.StockLocation_DispatchPallet)
-          Result.MaxRows = APSV.DataLayer.GetMaxRows(SilosTypeEnum.StockLocation_DispatchPallet)
+          Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20619)
+          Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20619)
+          Result.MaxRows = APSV.DataLayer.GetMaxRows(20619)
 
           'call the proc
           Dim dbConn As New Connection, SQLCmd As SqlCommand, dba As New SqlDataAdapter, MasterDT As New DataTable
@@ -154,7 +154,7 @@ Namespace Silos.StockLocation_DispatchPallet
           SQLCmd = New SqlCommand With {
             .Connection = dbConn.Conn,
             .CommandType = CommandType.StoredProcedure,
-            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(SilosTypeEnum.StockLocation_DispatchPallet_Save),
+            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20625),
             .CommandText = Result.ProcName
           }
           SQLCmd.Parameters.AddRange(SQLParameters.ToArray)
@@ -168,7 +168,7 @@ Namespace Silos.StockLocation_DispatchPallet
           End If
 
           ' Not run when IsWeb.
-          If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(SilosTypeEnum.StockLocation_DispatchPallet_Save)
+          If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(20625)
 
           Result.Finalise(ErrMsg, callStartTicks, Nothing, Nothing, Nothing, False)
         Catch ex As SqlException

@@ -6,7 +6,7 @@ Namespace Silos.StockLocation_DispatchPalletList
 ''' One cache entry for a dispatch pallet list query. The seven filters act as the cache key and
 ''' also as the procedure parameters.
 ''' </summary>
-Public Class CacheItem
+Partial Public Class CacheItem
 	Inherits Framework.CacheItem
 	
 	''' <summary>

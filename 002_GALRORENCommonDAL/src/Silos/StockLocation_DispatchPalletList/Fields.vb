@@ -3,7 +3,7 @@ Namespace Silos.StockLocation_DispatchPalletList
 ''' <summary>
 ''' Defines no column names for the list results.
 ''' </summary>
-Public Module Fields
+Partial Public Module Fields
 
 End Module
 

@@ -7,51 +7,14 @@ Namespace Silos.StockLocation_DispatchPalletList
 ''' Holds the filter values for the dispatch pallet list. The same values are sent to the procedure
 ''' as parameters and used to filter the cached MasterData in memory.
 ''' </summary>
-Public Class CacheItem
+Partial Public Class CacheItem
     Inherits GALROREN.Common.DAL.Framework.CacheItem
 
-    Public Property DispatchPalletStockLocationName As String
-    Public Property LocationID As Int32?
-    Public Property DispatchOrderID As Int32?
-    Public Property DispatchLoadID As Int32?
-    Public Property DispatchToClientID As Int32?
-    Public Property StockLocationStockLocationID As Int32?
 
-    ''' <summary>
-    ''' This filter is only sent to the procedure. ApplyLinq neither takes it nor filters on it; it
-    ''' keeps the value of the item it is called on.
-    ''' </summary>
-    Public Property FilterStockLocationStatusID As Nullable(Of Integer)
 
-    Public ReadOnly Property SQLParameters As List(Of SqlParameter)
-        Get
-            ' A new list is built on every read. A SqlParameter can belong to only one command's
-            ' collection at a time, so each command gets its own.
-            Return New List(Of SqlParameter) From {CreateParameter("DispatchPalletStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, DispatchPalletStockLocationName), CreateParameter("LocationID", SqlDbType.Int, ParameterDirection.Input, LocationID), CreateParameter("DispatchOrderID", SqlDbType.Int, ParameterDirection.Input, DispatchOrderID), CreateParameter("DispatchLoadID", SqlDbType.Int, ParameterDirection.Input, DispatchLoadID), CreateParameter("DispatchToClientID", SqlDbType.Int, ParameterDirection.Input, DispatchToClientID), CreateParameter("StockLocationStockLocationID", SqlDbType.Int, ParameterDirection.Input, StockLocationStockLocationID), CreateParameter("FilterStockLocationStatusID", SqlDbType.Int, ParameterDirection.Input, FilterStockLocationStatusID)}
-        End Get
-    End Property
 
-    Public ReadOnly Property LinqParameters As List(Of SqlParameter)
-        Get
-            Dim _LinqParameters As New List(Of SqlParameter)
-            _LinqParameters.AddRange(SQLParameters)
-            Return _LinqParameters
-        End Get
-    End Property
 
-    Public Sub New()
-        MyBase.New()
-    End Sub
 
-    Public Sub New(DispatchPalletStockLocationName As String, LocationID As Int32?, DispatchOrderID As Int32?, DispatchLoadID As Int32?, DispatchToClientID As Int32?, StockLocationStockLocationID As Int32?, FilterStockLocationStatusID As Int32?)
-        Me.DispatchPalletStockLocationName = DispatchPalletStockLocationName
-        Me.LocationID = LocationID
-        Me.DispatchOrderID = DispatchOrderID
-        Me.DispatchLoadID = DispatchLoadID
-        Me.DispatchToClientID = DispatchToClientID
-        Me.StockLocationStockLocationID = StockLocationStockLocationID
-        Me.FilterStockLocationStatusID = FilterStockLocationStatusID
-    End Sub
 
     ''' <summary>
     ''' Returns a new item and leaves this item's MasterData untouched. A Nothing argument means no
@@ -120,7 +83,7 @@ End Class
 ''' Column names used to read MasterData rows. These are public variables, not constants, so a
 ''' change here affects every reader.
 ''' </summary>
-Public Module Fields
+Partial Public Module Fields
     Public ADDEDTEXT As String = "ADDEDTEXT"
     Public DISPATCHPALLETSTOCKLOCATIONID As String = "DISPATCHPALLETSTOCKLOCATIONID"
     Public DISPATCHPALLETSTOCKLOCATIONNAME As String = "DISPATCHPALLETSTOCKLOCATIONNAME"

@@ -96,7 +96,7 @@ Partial Public Class API
                 _Command.CommandType = CommandType.StoredProcedure
 
                 'Set the command timeout
-                _Command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Common.Constants.AppResource.RESOURCE_ID.DAL_SP_USP_PROCESSSTOCKLOCATION_EMPTYSTOCKCAGE)
+                _Command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20695)
 
                 'Assign the stored procedure name to the command object
                 _Command.CommandText = _ProcResult.ProcName
@@ -117,7 +117,7 @@ Partial Public Class API
                 If Not Common.Helpers.APSV.IsWeb Then
                     ' Web cache expiry is only saved outside the web app and only after the
                     ' procedure ran without throwing.
-                    Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(Common.Constants.AppResource.RESOURCE_ID.DAL_SP_USP_PROCESSSTOCKLOCATION_EMPTYSTOCKCAGE)
+                    Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20695)
                 End If
 
                 ' Update the ProcResult with the success

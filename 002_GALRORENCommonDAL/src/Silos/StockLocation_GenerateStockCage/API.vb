@@ -68,7 +68,7 @@ Namespace Silos.StockLocation_GenerateStockCage
 			Dim ls_WebUser As String = Nothing
 
 			' This is stamped before any checks, so rejected calls also count as activity.
-			Helpers.APSV.LastActivityDateTime = DateTime.Now
+			Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
 			Try
 				'add parameters to objects
@@ -95,14 +95,14 @@ Namespace Silos.StockLocation_GenerateStockCage
 				}
 
 				' A web call without a user ID ends here and runs no database work.
-				If Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue Then
+				If Common.Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue Then
 					retVal.Finalise(Nothing, Nothing, Nothing, Nothing, Nothing, True)
 					Return retVal
 				End If
 
 				If WebUID.HasValue Then
 					'normal securitycheck
-					Dim securityResult = Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
+					Dim securityResult = Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
 					If Not securityResult.Success Then
 						retVal.Finalise(ls_WebUser, Nothing, securityResult.ExtendedErrorMessage, Nothing, Nothing, False)
 						Return retVal
@@ -112,20 +112,20 @@ Namespace Silos.StockLocation_GenerateStockCage
 					ls_WebUser = securityResult.Data.Rows(0).Field(Of String)(Silos.DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
 
 					'base security check
-					Dim securityResult2 = Helpers.APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, securityResult.Data.Rows(0).Field(Of Integer)(Silos.DBUser_DALSecurity.Fields.USERROLEID))
+					Dim securityResult2 = Common.Helpers.APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, securityResult.Data.Rows(0).Field(Of Integer)(Silos.DBUser_DALSecurity.Fields.USERROLEID))
 					If Not securityResult2.Success Then
 						retVal.Finalise(ls_WebUser, Nothing, securityResult2.ExtendedErrorMessage, Nothing, Nothing, False)
 						Return retVal
 					End If
 					' A successful check that returns no rows means the role lacks edit
 					' permission.
-					If Helpers.GeneralHelpers.IsEmpty(securityResult2.Data) Then
+					If Common.Helpers.GeneralHelpers.IsEmpty(securityResult2.Data) Then
 						retVal.Finalise(ls_WebUser, Nothing, "The current user does not have role security permission to edit this data", Nothing, Nothing, False)
 						Return retVal
 					End If
 				End If
 
-				Helpers.APSV.ShowDALHourGlass?.Invoke()
+				Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
 				Dim oconn As New Connection
 				Dim oraCommand As New SqlCommand
@@ -150,8 +150,8 @@ Namespace Silos.StockLocation_GenerateStockCage
 					oraCommand.ExecuteNonQuery()
 
 					' Cache expiry is saved only for non-web runs.
-					If Not Helpers.APSV.IsWeb Then
-						Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20473)
+					If Not Common.Helpers.APSV.IsWeb Then
+						Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20473)
 					End If
 
 					retVal.Finalise(ls_WebUser, ticksStarted, Nothing, Nothing, Nothing, False)
@@ -174,7 +174,7 @@ Namespace Silos.StockLocation_GenerateStockCage
 			Finally
 				' This also runs on the early security returns, where the hourglass was never
 				' shown.
-				Helpers.APSV.HideDALHourGlass?.Invoke()
+				Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 			End Try
 
 			Return retVal

@@ -98,9 +98,9 @@ Public Class API
                 '   Data not yet loaded...
                 '   Execute datalayer
                 GetOperation.CacheItemID = Date.Now.Ticks
-                GetOperation.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Silos.ApplicationFunction.StockLocation_ItemList_Get)
-                GetOperation.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Silos.ApplicationFunction.StockLocation_ItemList_Get)
-                GetOperation.MaxRows = APSV.DataLayer.GetMaxRows(Silos.ApplicationFunction.StockLocation_ItemList_Get)
+                GetOperation.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20746)
+                GetOperation.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20746)
+                GetOperation.MaxRows = APSV.DataLayer.GetMaxRows(20746)
                 Dim con As New Connection
                 Dim cmd As SqlCommand
                 Dim da As New SqlDataAdapter

@@ -87,9 +87,9 @@ Namespace Silos.StockLocation_ItemReportList
                 If myCacheItem.MasterData Is Nothing Then
 
                     myCacheItem.CacheItemID = Date.Now.Ticks
-                    myCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(QueryEndpoint.StockLocation_ItemReportList)
-                    myCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(QueryEndpoint.StockLocation_ItemReportList)
-                    myCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(QueryEndpoint.StockLocation_ItemReportList)
+                    myCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20768)
+                    myCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20768)
+                    myCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20768)
 
                     Dim cn As New Connection
                     Dim cm As SqlCommand

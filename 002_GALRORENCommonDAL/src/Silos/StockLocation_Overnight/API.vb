@@ -72,7 +72,7 @@ Namespace Silos.StockLocation_Overnight
                         .CommandType = CommandType.StoredProcedure
                         ' The override wins when it has a value; otherwise the endpoint's
                         ' configured timeout applies.
-                        .CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(QueryEndpoint.StockLocation_Overnight))
+                        .CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(21852))
                         .CommandText = myProcResult.ProcName
                         .Parameters.AddRange(myParams.ToArray)
                     End With
@@ -87,7 +87,7 @@ Namespace Silos.StockLocation_Overnight
                     cm.ExecuteNonQuery()
 
                     If Not APSV.IsWeb Then
-                        APSV.DataLayer.DBWebCacheExpiry.Save(QueryEndpoint.StockLocation_Overnight)
+                        APSV.DataLayer.DBWebCacheExpiry.Save(21852)
                     End If
 
                     ' Server messages reach the caller through Information, set below, not through

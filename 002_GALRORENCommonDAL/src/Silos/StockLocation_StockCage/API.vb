@@ -127,7 +127,7 @@ Namespace Silos.StockLocation_StockCage
 						Catch SqlEx As SqlException
 							ci.Finalise(ErrorText, FromCacheAtTicks, sqlException:=SqlEx)
 						Catch ex As Exception
-							ci.Finalise(ErrorText, FromCacheAtTicks, ex:=ex)
+							ci.Finalise(ErrorText, FromCacheAtTicks, exception:=ex)
 						Finally
 							objConnection.CloseConn()
 						End Try
@@ -166,11 +166,11 @@ ByVal IsActive As Boolean, ByVal LayerCount As Integer?, ByVal StockLocationID A
 			Try
 
 				'add parameters
-				SqlParams.Add(ParameterHelper.CreateParameter("IsActive", SqlDbType.Bit, parameterDirection:=ParameterDirection.Input, value:=IsActive))
-				SqlParams.Add(ParameterHelper.CreateParameter("LayerCount", SqlDbType.Int, parameterDirection:=ParameterDirection.Input, value:=LayerCount))
+				SqlParams.Add(ParameterHelper.CreateParameter("IsActive", SqlDbType.Bit, direction:=ParameterDirection.Input, value:=IsActive))
+				SqlParams.Add(ParameterHelper.CreateParameter("LayerCount", SqlDbType.Int, direction:=ParameterDirection.Input, value:=LayerCount))
 				' InputOutput lets the procedure write the saved location's ID back into this
 				' parameter.
-				SqlParams.Add(ParameterHelper.CreateParameter("StockLocationID", SqlDbType.Int, parameterDirection:=ParameterDirection.InputOutput, value:=StockLocationID))
+				SqlParams.Add(ParameterHelper.CreateParameter("StockLocationID", SqlDbType.Int, direction:=ParameterDirection.InputOutput, value:=StockLocationID))
 
 				result = New ProcResult With {
 			.ProcName = "usp_SaveStockLocation_StockCage",
@@ -217,7 +217,7 @@ ByVal IsActive As Boolean, ByVal LayerCount As Integer?, ByVal StockLocationID A
 					Catch SqlEx As SqlException
 						result.Finalise(ErrorText, FromCacheAtTicks, sqlException:=SqlEx)
 					Catch ex As Exception
-						result.Finalise(ErrorText, FromCacheAtTicks, ex:=ex)
+						result.Finalise(ErrorText, FromCacheAtTicks, exception:=ex)
 					Finally
 						' Runs even when the save fails, so related caches are always expired.
 						CacheExpiry.ExpireSaveRelatedCache()

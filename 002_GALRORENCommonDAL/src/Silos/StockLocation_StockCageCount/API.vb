@@ -140,11 +140,11 @@ Public Class API
                     ' Only successful fetches are cached. On any exception the item is finalised
                     ' but not added, so the next identical call queries the database again.
                     Me.CacheItemList.Add(cacheQueryObj)
-                    cacheQueryObj.Finalise(Message:=errorMessage, ExecTimeTicks:=execStartTicks)
+                    cacheQueryObj.Finalise(errorMessage:=errorMessage, startTimer:=execStartTicks)
                 Catch ex As Microsoft.Data.SqlClient.SqlException
-                    cacheQueryObj.Finalise(Message:=errorMessage, ExecTimeTicks:=execStartTicks, SQLException:=ex)
+                    cacheQueryObj.Finalise(errorMessage:=errorMessage, startTimer:=execStartTicks, SQLException:=ex)
                 Catch ex As Exception
-                    cacheQueryObj.Finalise(Message:=errorMessage, ExecTimeTicks:=execStartTicks, Exception:=ex)
+                    cacheQueryObj.Finalise(errorMessage:=errorMessage, startTimer:=execStartTicks, Exception:=ex)
                 Finally
                     dbConnection?.CloseConn()
                     dbConnection.Dispose()

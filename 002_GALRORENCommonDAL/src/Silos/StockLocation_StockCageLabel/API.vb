@@ -44,7 +44,7 @@ Public Class API
         Try
             ' On web, a call without WebUID returns a failed item before any cache or database
             ' access.
-            If Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue Then
+            If Common.Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue Then
                 'WebUID must specified for web.
                 CacheItem.Finalise(, , , , , True)
                 Return CacheItem
@@ -54,7 +54,7 @@ Public Class API
                 ' A failed user lookup ends the call with that lookup's error, while the user name
                 ' is still Nothing. A successful lookup is read from its first row, so Success
                 ' must come with at least one row.
-                Dim DBUsertem As GALROREN.Common.DAL.Framework.CacheItem = Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
+                Dim DBUsertem As GALROREN.Common.DAL.Framework.CacheItem = Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
                 If Not DBUsertem.Success Then
                     CacheItem.Finalise(compositeUserName, Nothing, DBUsertem.ExtendedErrorMessage)
                     Return CacheItem
@@ -107,7 +107,7 @@ Public Class API
                     ' Shown here but hidden in the outer Finally. That Finally also runs on the
                     ' early returns, where it was never shown.
                     If APSV.ShowDALHourGlass IsNot Nothing Then
-                        APSV.ShowDALHourGlass()
+                        APSV.ShowDALHourGlass.Invoke()
                     End If
 
                     If Not Connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(Connection.ConnectionError)
@@ -166,7 +166,7 @@ Public Class API
             End If
 
             ' Also runs for reused truncated items, so it fires on every call that returns one.
-            If Helpers.APSV.HandleDALIsMaxRows IsNot Nothing AndAlso CacheItem.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows(CacheItem)
+            If Common.Helpers.APSV.HandleDALIsMaxRows IsNot Nothing AndAlso CacheItem.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows.Invoke(CacheItem)
 
             'not cache expired, or if cache expired it failed to get an updated version.
 
@@ -175,8 +175,8 @@ Public Class API
 
         Finally
 
-            If Helpers.APSV.HideDALHourGlass IsNot Nothing Then
-                Helpers.APSV.HideDALHourGlass()
+            If Common.Helpers.APSV.HideDALHourGlass IsNot Nothing Then
+                Common.Helpers.APSV.HideDALHourGlass.Invoke()
             End If
 
         End Try

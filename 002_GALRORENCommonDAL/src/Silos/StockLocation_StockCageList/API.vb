@@ -140,7 +140,7 @@ Public Class API
 
                     ' Hidden again in the outer Finally on every exit.
                     If APSV.ShowDALHourGlass IsNot Nothing Then
-                        APSV.ShowDALHourGlass()
+                        APSV.ShowDALHourGlass.Invoke()
                     End If
 
                     If Not Connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(Connection.ConnectionError)
@@ -199,7 +199,7 @@ Public Class API
 
             ' Also fires for reused truncated items. After this, every successful result, fresh or
             ' cached, is narrowed by ApplyLinq.
-            If Helpers.APSV.HandleDALIsMaxRows IsNot Nothing AndAlso CacheItem.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows(CacheItem)
+            If Common.Helpers.APSV.HandleDALIsMaxRows IsNot Nothing AndAlso CacheItem.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows.Invoke(CacheItem)
 
             'not cache expired, or if cache expired it failed to get an updated version.
 
@@ -208,8 +208,8 @@ Public Class API
 
         Finally
 
-            If Helpers.APSV.HideDALHourGlass IsNot Nothing Then
-                Helpers.APSV.HideDALHourGlass()
+            If Common.Helpers.APSV.HideDALHourGlass IsNot Nothing Then
+                Common.Helpers.APSV.HideDALHourGlass.Invoke()
             End If
 
         End Try

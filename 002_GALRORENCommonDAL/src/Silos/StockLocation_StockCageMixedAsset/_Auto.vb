@@ -35,7 +35,7 @@ Public Class API
     Dim p As New List(Of SqlClient.SqlParameter) 'Parameter List
     Dim CompositeUsername As String = Nothing
 
-    Helpers.APSV.LastActivityDateTime = Date.Now
+    Common.Helpers.APSV.LastActivityDateTime = Date.Now
     Try
       Dim procResult As New Framework.ProcResult() With {
           .ProcName = "usp_ProcessStockLocation_StockCageMixedAsset",
@@ -43,7 +43,7 @@ Public Class API
           .Parameters = p,
           .ProcType = Constants.Enums.ProcType.PROCESS
       }
-      Helpers.APSV.ShowDALHourGlass?.Invoke()
+      Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
       Dim d As New Framework.Connection
       Dim cmd As New SqlClient.SqlCommand
@@ -57,7 +57,7 @@ Public Class API
         cmd.Connection = d.Conn
         cmd.CommandType = CommandType.StoredProcedure
         ' A timeout passed by the caller wins. Otherwise the value looked up for 21885 is used.
-        cmd.CommandTimeout = If(OverrideQueryTimeout, Helpers.APSV.DataLayer.GetQueryTimeout(21885))
+        cmd.CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(21885))
         cmd.CommandText = procResult.ProcName
         cmd.Parameters.AddRange(p.ToArray)
 
@@ -72,7 +72,7 @@ Public Class API
       Catch ex As SqlClient.SqlException
         procResult.Finalise(CompositeUsername, procStart, sqlException:=ex)
       Catch ex As Exception
-        procResult.Finalise(CompositeUsername, procStart, genericException:=ex)
+        procResult.Finalise(CompositeUsername, procStart, exception:=ex)
       Finally
         procResult.Information = _infoMessage
         ' Detaching stops the connection from calling back into this instance after the call ends.
@@ -88,7 +88,7 @@ Public Class API
       ' SQL and other errors are recorded in procResult rather than thrown to the caller.
       Return procResult
     Finally
-      Helpers.APSV.HideDALHourGlass?.Invoke()
+      Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
   End Function
   Private Sub Proc_InfoMessage(sender As Object, e As SqlClient.SqlInfoMessageEventArgs)
@@ -101,7 +101,7 @@ Public Class CacheExpiry
   Public Shared Sub ExpireProcessRelatedCache()
     ' Empties the cache list of the StockCageMixedAsset data so later reads do not see data from
     ' before the process ran.
-    Helpers.APSV.DataLayer.StockLocation_StockCageMixedAssetList.CacheItemList.Clear()
+    Common.Helpers.APSV.DataLayer.StockLocation_StockCageMixedAssetList.CacheItemList.Clear()
   End Sub
 End Class
 End Namespace

@@ -36,7 +36,7 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
             foundCacheItem.RootDisplayName = "StockLocation_StockCageMixedAssetList"
             Dim errorMessageOverride As String = Nothing
             ' Updated on every call, including calls answered from the cache.
-            Helpers.APSV.LastActivityDateTime = Date.Now
+            Common.Helpers.APSV.LastActivityDateTime = Date.Now
             Try
 
                 '- delete expired items
@@ -50,27 +50,27 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
                     ' Narrowing it in memory would silently drop rows that a fresh query would
                     ' return, so every argument must be equal.
                     If item.IsMaxRows Then '- ensure that properties are exactly matched when MaxRows have been exceeded
-                        If Not Helpers.GeneralHelpers.ExactMatch(item.FilterAssetSerialNo, FilterAssetSerialNo) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.FilterConsignmentClientID, FilterConsignmentClientID) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.FilterDispatchOrderID, FilterDispatchOrderID) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.FilterSalesOrderID, FilterSalesOrderID) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.FilterServiceContractID, FilterServiceContractID) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HasMixedAsset, HasMixedAsset) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HasMixedAssetModel, HasMixedAssetModel) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HasMixedAssetStatus, HasMixedAssetStatus) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HasMixedAssetType, HasMixedAssetType) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HasMixedConsignmentClient, HasMixedConsignmentClient) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HasMixedServiceContract, HasMixedServiceContract) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.LocationID, LocationID) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.StockLocationName, StockLocationName) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.IsNotInternal, IsNotInternal) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HandlingUnitStockLocationName, HandlingUnitStockLocationName) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.StocktakeID, StocktakeID) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HasMixedFailureCategory, HasMixedFailureCategory) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HasMixedForeignAsset, HasMixedForeignAsset) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.StockLocationStockLocationID, StockLocationStockLocationID) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HasMixedOwnerClient, HasMixedOwnerClient) OrElse
-                        Not Helpers.GeneralHelpers.ExactMatch(item.HasMixedRepatriation, HasMixedRepatriation) Then
+                        If Not Common.Helpers.GeneralHelpers.ExactMatch(item.FilterAssetSerialNo, FilterAssetSerialNo) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.FilterConsignmentClientID, FilterConsignmentClientID) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.FilterDispatchOrderID, FilterDispatchOrderID) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.FilterSalesOrderID, FilterSalesOrderID) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.FilterServiceContractID, FilterServiceContractID) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasMixedAsset, HasMixedAsset) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasMixedAssetModel, HasMixedAssetModel) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasMixedAssetStatus, HasMixedAssetStatus) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasMixedAssetType, HasMixedAssetType) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasMixedConsignmentClient, HasMixedConsignmentClient) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasMixedServiceContract, HasMixedServiceContract) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.LocationID, LocationID) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.StockLocationName, StockLocationName) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.IsNotInternal, IsNotInternal) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HandlingUnitStockLocationName, HandlingUnitStockLocationName) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.StocktakeID, StocktakeID) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasMixedFailureCategory, HasMixedFailureCategory) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasMixedForeignAsset, HasMixedForeignAsset) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.StockLocationStockLocationID, StockLocationStockLocationID) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasMixedOwnerClient, HasMixedOwnerClient) OrElse
+                        Not Common.Helpers.GeneralHelpers.ExactMatch(item.HasMixedRepatriation, HasMixedRepatriation) Then
                             Continue For
                         End If
                         foundCacheItem = item
@@ -80,10 +80,10 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
                         ' and stocktake must equal the cached values, because the cached rows were
                         ' fetched for them. VB string = treats Nothing and "" as equal.
                         If item.FilterAssetSerialNo = FilterAssetSerialNo AndAlso
-                        Helpers.GeneralHelpers.ExactMatch(item.FilterConsignmentClientID, FilterConsignmentClientID) AndAlso
-                        Helpers.GeneralHelpers.ExactMatch(item.FilterDispatchOrderID, FilterDispatchOrderID) AndAlso
-                        Helpers.GeneralHelpers.ExactMatch(item.FilterSalesOrderID, FilterSalesOrderID) AndAlso
-                        Helpers.GeneralHelpers.ExactMatch(item.FilterServiceContractID, FilterServiceContractID) Then
+                        Common.Helpers.GeneralHelpers.ExactMatch(item.FilterConsignmentClientID, FilterConsignmentClientID) AndAlso
+                        Common.Helpers.GeneralHelpers.ExactMatch(item.FilterDispatchOrderID, FilterDispatchOrderID) AndAlso
+                        Common.Helpers.GeneralHelpers.ExactMatch(item.FilterSalesOrderID, FilterSalesOrderID) AndAlso
+                        Common.Helpers.GeneralHelpers.ExactMatch(item.FilterServiceContractID, FilterServiceContractID) Then
 
                             ' A cached flag of False means the rows were not narrowed by that
                             ' flag, so the item serves both True and False requests. For example,
@@ -95,17 +95,17 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
                                         If Not item.HasMixedAssetType OrElse item.HasMixedAssetType = HasMixedAssetType Then
                                             If Not item.HasMixedConsignmentClient OrElse item.HasMixedConsignmentClient = HasMixedConsignmentClient Then
                                                 If Not item.HasMixedServiceContract OrElse item.HasMixedServiceContract = HasMixedServiceContract Then
-                                                    If Helpers.GeneralHelpers.ExactMatch(item.LocationID, LocationID) AndAlso
+                                                    If Common.Helpers.GeneralHelpers.ExactMatch(item.LocationID, LocationID) AndAlso
                                             item.StockLocationName = StockLocationName Then
                                                         If Not item.IsNotInternal OrElse item.IsNotInternal = IsNotInternal Then
                                                             ' A cached item with no handling unit name, or no
                                                             ' stock location ID, holds all rows, so it can serve
                                                             ' any value of that argument.
-                                                            If item.HandlingUnitStockLocationName Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(item.HandlingUnitStockLocationName, HandlingUnitStockLocationName) Then
-                                                                If Helpers.GeneralHelpers.ExactMatch(item.StocktakeID, StocktakeID) Then
+                                                            If item.HandlingUnitStockLocationName Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.HandlingUnitStockLocationName, HandlingUnitStockLocationName) Then
+                                                                If Common.Helpers.GeneralHelpers.ExactMatch(item.StocktakeID, StocktakeID) Then
                                                                     If Not item.HasMixedFailureCategory OrElse item.HasMixedFailureCategory = HasMixedFailureCategory Then
                                                                         If Not item.HasMixedForeignAsset OrElse item.HasMixedForeignAsset = HasMixedForeignAsset Then
-                                                                            If Not item.StockLocationStockLocationID.HasValue OrElse Helpers.GeneralHelpers.ExactMatch(item.StockLocationStockLocationID, StockLocationStockLocationID) Then
+                                                                            If Not item.StockLocationStockLocationID.HasValue OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.StockLocationStockLocationID, StockLocationStockLocationID) Then
                                                                                 If Not item.HasMixedOwnerClient OrElse item.HasMixedOwnerClient = HasMixedOwnerClient Then
                                                                                     If Not item.HasMixedRepatriation OrElse item.HasMixedRepatriation = HasMixedRepatriation Then
                                                                                         foundCacheItem = item
@@ -135,9 +135,9 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
                     foundCacheItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row limit are read on each fetch, so a change to them
                     ' applies only to queries not already cached.
-                    foundCacheItem.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(18860)
-                    foundCacheItem.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(18860)
-                    foundCacheItem.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(18860)
+                    foundCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(18860)
+                    foundCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(18860)
+                    foundCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(18860)
 
                     Dim cnDal As New DAL.Framework.Connection
                     Dim cmDal As Microsoft.Data.SqlClient.SqlCommand
@@ -146,7 +146,7 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
                     Dim requestID As Int64 = Date.Now.Ticks
                     foundCacheItem.Parameters = foundCacheItem.SQLParameters
                     Try
-                        Helpers.APSV.ShowDALHourGlass?.Invoke()
+                        Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
                         ' OpenConn reports failure by returning False. Throwing here sends that
                         ' failure through the same Finalise path as other errors.
                         If Not cnDal.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -207,7 +207,7 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
                     '  result in incomplete data.  The caller needs to alert the user that only
                     '  the first n rows are returned, so they can add further filters to narrow
                     '  the dataset to what they require.
-                    Helpers.APSV.HandleDALIsMaxRows?.Invoke(foundCacheItem)
+                    Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(foundCacheItem)
                 End If
 
                 'up to this point, the item has been cached, now we can extract just the consumer's 
@@ -218,7 +218,7 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
             Finally
                 ' Runs on cache hits as well, even though the hourglass was shown only when a
                 ' query was made.
-                Helpers.APSV.HideDALHourGlass?.Invoke()
+                Common.Helpers.APSV.HideDALHourGlass?.Invoke()
             End Try
         End Function
     End Class

@@ -36,7 +36,7 @@ Public Class API
     Dim p As New List(Of SqlClient.SqlParameter) 'Parameter List
     Dim CompositeUsername As String = Nothing
 
-    Helpers.APSV.LastActivityDateTime = Date.Now
+    Common.Helpers.APSV.LastActivityDateTime = Date.Now
     Try
       p.Add(DAL.Helpers.ParameterHelper.CreateParameter("ParentStockLocationName", SqlDbType.VarChar, ParameterDirection.Input, ParentStockLocationName))
       p.Add(DAL.Helpers.ParameterHelper.CreateParameter("StockLocationID", SqlDbType.Int, ParameterDirection.Input, StockLocationID))
@@ -48,7 +48,7 @@ Public Class API
           .ProcType = Constants.Enums.ProcType.PROCESS
       }
       'If we are running on the web & we haven't provided a WebUID, then throw error
-      If Helpers.APSV.IsWeb Then
+      If Common.Helpers.APSV.IsWeb Then
         ' On the web a WebUID is required. Without one, the result is finalised with the last flag
         ' set and returned before any connection is opened.
         If Not WebUID.HasValue Then
@@ -60,7 +60,7 @@ Public Class API
       'Check users role allows them to perform this action
       If WebUID.HasValue Then
         'Get the CompositeUsername for the UID, so it can be logged as a field in the DB Cache record
-        Dim result = Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
+        Dim result = Common.Helpers.APSV.DataLayer.DBUser_DALSecurity.Get(WebUID)
         If Not result.Success Then 'helpful info has already been logged in (cache & exception) so simply pass results back the return variable
           procResult.Finalise(CompositeUsername, Nothing, result.ExtendedErrorMessage)
           Return procResult
@@ -70,14 +70,14 @@ Public Class API
         CompositeUsername = result.Data.Rows(0).Field(Of String)(DAL.Silos.DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
 
         ' The role check uses key 523 and the USERROLEID from the same user row.
-        result = Helpers.APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, result.Data.Rows(0).Field(Of Integer)(DAL.Silos.DBUser_DALSecurity.Fields.USERROLEID))
+        result = Common.Helpers.APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, result.Data.Rows(0).Field(Of Integer)(DAL.Silos.DBUser_DALSecurity.Fields.USERROLEID))
         If Not result.Success Then 'helpful info has already been logged in (cache & exception) so simply pass results back the return variable
           procResult.Finalise(CompositeUsername, Nothing, result.ExtendedErrorMessage)
           Return procResult
         End If
         ' A successful but empty result means the role lacks permission, and the call stops here
         ' with a message.
-        If Helpers.GeneralHelpers.IsEmpty(result.Data) Then
+        If Common.Helpers.GeneralHelpers.IsEmpty(result.Data) Then
           procResult.Finalise(CompositeUsername, Nothing, "The current user does not have role security permission to edit this data")
           Return procResult
         End If
@@ -85,7 +85,7 @@ Public Class API
 
       ' The hourglass shows only once the checks pass. The early returns above still go through
       ' the outer Finally, so Hide can run without a matching Show.
-      Helpers.APSV.ShowDALHourGlass?.Invoke()
+      Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
       Dim d As New Framework.Connection
       Dim cmd As New SqlClient.SqlCommand
@@ -100,7 +100,7 @@ Public Class API
         cmd.CommandType = CommandType.StoredProcedure
         ' There is no timeout override here. 20241 is also the key passed to DBWebCacheExpiry.Save
         ' below.
-        cmd.CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(20241)
+        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20241)
         cmd.CommandText = procResult.ProcName
         cmd.Parameters.AddRange(p.ToArray)
 
@@ -110,17 +110,17 @@ Public Class API
         cmd.ExecuteNonQuery()
 
         'this ensures proc_Processes are not cached, just the GET (calling the GET returns the lastmodifieddate which is definitely used)
-        If Not Helpers.APSV.IsWeb Then
+        If Not Common.Helpers.APSV.IsWeb Then
           ' Only runs off the web. It sits after ExecuteNonQuery, so a failed procedure does not
           ' record the web cache expiry.
-          Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20241) 'this is called by the Broadcaster.  It ensures the WebAPI cache is expired for all records of the same type as this proc.
+          Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20241) 'this is called by the Broadcaster.  It ensures the WebAPI cache is expired for all records of the same type as this proc.
         End If
 
         procResult.Finalise(CompositeUsername, procStart)
       Catch ex As SqlClient.SqlException
         procResult.Finalise(CompositeUsername, procStart, sqlException:=ex)
       Catch ex As Exception
-        procResult.Finalise(CompositeUsername, procStart, genericException:=ex)
+        procResult.Finalise(CompositeUsername, procStart, exception:=ex)
       Finally
         procResult.Information = _infoMessage
         If Not cmd.Connection Is Nothing Then RemoveHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
@@ -133,7 +133,7 @@ Public Class API
       End Try
       Return procResult
     Finally
-      Helpers.APSV.HideDALHourGlass?.Invoke()
+      Common.Helpers.APSV.HideDALHourGlass?.Invoke()
     End Try
   End Function
   Private Sub Proc_InfoMessage(sender As Object, e As SqlClient.SqlInfoMessageEventArgs)

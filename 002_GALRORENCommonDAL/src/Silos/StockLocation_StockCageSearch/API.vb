@@ -86,9 +86,9 @@ Namespace Silos.StockLocation_StockCageSearch
                     ' Reaching here means no cached item matched. The current tick count becomes
                     ' the new item's ID.
                     item.CacheItemID = Date.Now.Ticks
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Framework.CacheExpiry.StockLocation_StockCageSearch)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Framework.CacheExpiry.StockLocation_StockCageSearch)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(Framework.CacheExpiry.StockLocation_StockCageSearch)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22485)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22485)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(22485)
 
                     Dim Conn As New Connection
                     Dim Cmd As SqlCommand

@@ -65,9 +65,9 @@ Namespace Silos.StockLocation_StockCageSimpleList
                 If item.MasterData Is Nothing Then
 
                     item.CacheItemID = Date.Now.Ticks
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Framework.CacheExpiry.StockLocation_StockCageSimpleList)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Framework.CacheExpiry.StockLocation_StockCageSimpleList)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(Framework.CacheExpiry.StockLocation_StockCageSimpleList)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20236)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20236)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(20236)
 
                     Dim Conn As New Connection
                     Dim Cmd As SqlCommand

@@ -128,18 +128,18 @@ Public Class API
 		Dim CompositeUsername As String = Nothing
 
 		' Set before the web check, so even a rejected call counts as activity.
-		Helpers.APSV.LastActivityDateTime = Date.Now
+		Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
 		Try
 
 			' On the web a call without a user returns here, without reading or filling the cache.
-			If Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue Then
+			If Common.Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue Then
 				theCacheItem.Finalise(Nothing, Nothing, Nothing, Nothing, Nothing, True)
 				Return theCacheItem
 			End If
 
 			If WebUID.HasValue Then
-				Dim theSecurityDAL = Helpers.APSV.DataLayer.DBUser_DALSecurity
+				Dim theSecurityDAL = Common.Helpers.APSV.DataLayer.DBUser_DALSecurity
 				Dim securityCacheItem = theSecurityDAL.Get(WebUID)
 				If Not securityCacheItem.Success Then
 					theCacheItem.Finalise(CompositeUsername, Nothing, securityCacheItem.ExtendedErrorMessage, Nothing, Nothing, False)
@@ -162,9 +162,9 @@ Public Class API
 				If item.IsMaxRows Then
 
 					'check if IsMaxRows to ensure criteria is greater of equal to
-					If Helpers.GeneralHelpers.ExactMatch(item.AssetID, AssetID) AndAlso _
-					 Helpers.GeneralHelpers.ExactMatch(item.HasCheckInPhoto, HasCheckInPhoto) AndAlso _
-					  Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) Then
+					If Common.Helpers.GeneralHelpers.ExactMatch(item.AssetID, AssetID) AndAlso _
+					 Common.Helpers.GeneralHelpers.ExactMatch(item.HasCheckInPhoto, HasCheckInPhoto) AndAlso _
+					  Common.Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) Then
 						theCacheItem = item
 						Exit For
 					End If
@@ -172,9 +172,9 @@ Public Class API
 				Else
 
 					'check if not(IsMaxRows) to ensure criteria is exact match
-					If Helpers.GeneralHelpers.ExactMatch(item.AssetID, AssetID) AndAlso _
+					If Common.Helpers.GeneralHelpers.ExactMatch(item.AssetID, AssetID) AndAlso _
 					 item.HasCheckInPhoto = HasCheckInPhoto AndAlso _
-					  Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) Then
+					  Common.Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) Then
 						theCacheItem = item
 						Exit For
 					End If
@@ -189,9 +189,9 @@ Public Class API
 				' Ticks are 100-nanosecond units, so two fills in the same tick get the same id.
 				' CacheExists then returns False for that id, because it needs exactly one match.
 				theCacheItem.CacheItemID = Date.Now.Ticks
-				theCacheItem.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(20721)
-				theCacheItem.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(20721)
-				theCacheItem.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(20721)
+				theCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20721)
+				theCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20721)
+				theCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20721)
 
 				Dim theDatabase As New Framework.Connection
 				Dim theCommand As SqlCommand
@@ -203,7 +203,7 @@ Public Class API
 
 				Try
 
-					Helpers.APSV.ShowDALHourGlass?.Invoke()
+					Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
 					If Not theDatabase.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 						Throw New Exception(theDatabase.ConnectionError)
@@ -258,7 +258,7 @@ Public Class API
 
 			' Fires for a capped result whether it came from the cache or a fresh fill.
 			If theCacheItem.IsMaxRows Then
-				Helpers.APSV.HandleDALIsMaxRows?.Invoke(theCacheItem)
+				Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(theCacheItem)
 			End If
 
 			Return theCacheItem
@@ -266,7 +266,7 @@ Public Class API
 		Finally
 			' Runs on every exit, including early returns where ShowDALHourGlass was never
 			' invoked.
-			Helpers.APSV.HideDALHourGlass?.Invoke()
+			Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 		End Try
 
 	End Function

@@ -4,7 +4,7 @@ Namespace Silos.StockLocation_SuggestedStockCageCheckIn
   ''' Holds the ten filter values for the check-in suggestion query. Each one is sent as a stored
   ''' procedure parameter of the same name.
   ''' </summary>
-  Public Class CacheItem
+  Partial Public Class CacheItem
     Inherits GALROREN.Common.DAL.Framework.CacheItem
 
     Public Property AssetMatchTypeID As Integer?
@@ -26,16 +26,16 @@ Namespace Silos.StockLocation_SuggestedStockCageCheckIn
     Public ReadOnly Property SQLParameters() As List(Of Microsoft.Data.SqlClient.SqlParameter)
       Get
         Return New List(Of Microsoft.Data.SqlClient.SqlParameter) From {
-          Helpers.ParameterHelper.CreateParameter("AssetMatchTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, AssetMatchTypeID),
-          Helpers.ParameterHelper.CreateParameter("AssetModelID", Data.SqlDbType.Int, Data.ParameterDirection.Input, AssetModelID),
-          Helpers.ParameterHelper.CreateParameter("AssetTypeID", Data.SqlDbType.Int, Data.ParameterDirection.Input, AssetTypeID),
-          Helpers.ParameterHelper.CreateParameter("ConsignmentClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ConsignmentClientID),
-          Helpers.ParameterHelper.CreateParameter("HasCheckInPhoto", Data.SqlDbType.Bit, Data.ParameterDirection.Input, HasCheckInPhoto),
-          Helpers.ParameterHelper.CreateParameter("LocationID", Data.SqlDbType.Int, Data.ParameterDirection.Input, LocationID),
-          Helpers.ParameterHelper.CreateParameter("SalesOrderID", Data.SqlDbType.Int, Data.ParameterDirection.Input, SalesOrderID),
-          Helpers.ParameterHelper.CreateParameter("ServiceContractID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ServiceContractID),
-          Helpers.ParameterHelper.CreateParameter("CompositeOwnerClientID", Data.SqlDbType.Int, Data.ParameterDirection.Input, CompositeOwnerClientID),
-          Helpers.ParameterHelper.CreateParameter("ReturnReasonID", Data.SqlDbType.Int, Data.ParameterDirection.Input, ReturnReasonID)
+          Helpers.ParameterHelper.CreateParameter("AssetMatchTypeID", SqlDbType.Int, ParameterDirection.Input, AssetMatchTypeID),
+          Helpers.ParameterHelper.CreateParameter("AssetModelID", SqlDbType.Int, ParameterDirection.Input, AssetModelID),
+          Helpers.ParameterHelper.CreateParameter("AssetTypeID", SqlDbType.Int, ParameterDirection.Input, AssetTypeID),
+          Helpers.ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, ConsignmentClientID),
+          Helpers.ParameterHelper.CreateParameter("HasCheckInPhoto", SqlDbType.Bit, ParameterDirection.Input, HasCheckInPhoto),
+          Helpers.ParameterHelper.CreateParameter("LocationID", SqlDbType.Int, ParameterDirection.Input, LocationID),
+          Helpers.ParameterHelper.CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, SalesOrderID),
+          Helpers.ParameterHelper.CreateParameter("ServiceContractID", SqlDbType.Int, ParameterDirection.Input, ServiceContractID),
+          Helpers.ParameterHelper.CreateParameter("CompositeOwnerClientID", SqlDbType.Int, ParameterDirection.Input, CompositeOwnerClientID),
+          Helpers.ParameterHelper.CreateParameter("ReturnReasonID", SqlDbType.Int, ParameterDirection.Input, ReturnReasonID)
         }
       End Get
     End Property

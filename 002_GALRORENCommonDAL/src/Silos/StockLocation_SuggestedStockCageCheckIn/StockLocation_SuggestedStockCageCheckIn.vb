@@ -7,92 +7,20 @@ Namespace Silos.StockLocation_SuggestedStockCageCheckIn
 ''' One set of check-in criteria plus its result. All ten criteria take part in cache matching, so
 ''' changing any one of them means a separate entry and a separate query.
 ''' </summary>
-Public Class CacheItem
+Partial Public Class CacheItem
 	Inherits Framework.CacheItem
 
 #Region " Properties "
-	Public Property AssetMatchTypeID As Integer?
-	Public Property AssetModelID As Integer?
-	Public Property AssetTypeID As Integer?
-	Public Property ConsignmentClientID As Integer?
-	Public Property HasCheckInPhoto As Boolean
-	Public Property LocationID As Integer?
-	Public Property SalesOrderID As Integer?
-	Public Property ServiceContractID As Integer?
-	Public Property CompositeOwnerClientID As Integer?
-	Public Property ReturnReasonID As Integer?
 #End Region
 
 #Region " Wiring up an SQL query to the Parameter list "
-	''' <summary>
-	''' Returns new SqlParameter objects each time it is read. The copy kept in Parameters is
-	''' therefore never attached to the command that runs.
-	''' </summary>
-	Public ReadOnly Property SQLParameters As List(Of SqlParameter)
-		Get
-
-			Dim oList As New List(Of SqlParameter)
-			oList.Add(Helpers.ParameterHelper.CreateParameter("AssetMatchTypeID", SqlDbType.Int, ParameterDirection.Input, Me.AssetMatchTypeID))
-			oList.Add(Helpers.ParameterHelper.CreateParameter("AssetModelID", SqlDbType.Int, ParameterDirection.Input, Me.AssetModelID))
-			oList.Add(Helpers.ParameterHelper.CreateParameter("AssetTypeID", SqlDbType.Int, ParameterDirection.Input, Me.AssetTypeID))
-			oList.Add(Helpers.ParameterHelper.CreateParameter("ConsignmentClientID", SqlDbType.Int, ParameterDirection.Input, Me.ConsignmentClientID))
-			oList.Add(Helpers.ParameterHelper.CreateParameter("HasCheckInPhoto", SqlDbType.Bit, ParameterDirection.Input, Me.HasCheckInPhoto))
-			oList.Add(Helpers.ParameterHelper.CreateParameter("LocationID", SqlDbType.Int, ParameterDirection.Input, Me.LocationID))
-			oList.Add(Helpers.ParameterHelper.CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, Me.SalesOrderID))
-			oList.Add(Helpers.ParameterHelper.CreateParameter("ServiceContractID", SqlDbType.Int, ParameterDirection.Input, Me.ServiceContractID))
-			oList.Add(Helpers.ParameterHelper.CreateParameter("CompositeOwnerClientID", SqlDbType.Int, ParameterDirection.Input, Me.CompositeOwnerClientID))
-			oList.Add(Helpers.ParameterHelper.CreateParameter("ReturnReasonID", SqlDbType.Int, ParameterDirection.Input, Me.ReturnReasonID))
-			Return oList
-
-		End Get
-	End Property
 #End Region
 
 #Region " Wiring up a LINQ query to the Parameter list "
-	Public ReadOnly Property LinqParameters As List(Of SqlParameter)
-		Get
-
-			Dim theParamList As New List(Of SqlParameter)
-
-			Dim SqlParams As List(Of SqlParameter) = Me.SQLParameters
-			theParamList.AddRange(SqlParams)
-
-			Return theParamList
-
-		End Get
-	End Property
 #End Region
 
 #Region " Sub New "
-	Sub New()
-		MyBase.New()
-	End Sub
 
-	Sub New( _
-	 ByVal AssetMatchTypeID As Integer?, _
-	 ByVal AssetModelID As Integer?, _
-	 ByVal AssetTypeID As Integer?, _
-	 ByVal ConsignmentClientID As Integer?, _
-	 ByVal HasCheckInPhoto As Boolean, _
-	 ByVal LocationID As Integer?, _
-	 ByVal SalesOrderID As Integer?, _
-	 ByVal ServiceContractID As Integer?, _
-	 ByVal CompositeOwnerClientID As Integer?, _
-	 ByVal ReturnReasonID As Integer? _
-	)
-
-		Me.AssetMatchTypeID = AssetMatchTypeID
-		Me.AssetModelID = AssetModelID
-		Me.AssetTypeID = AssetTypeID
-		Me.ConsignmentClientID = ConsignmentClientID
-		Me.HasCheckInPhoto = HasCheckInPhoto
-		Me.LocationID = LocationID
-		Me.SalesOrderID = SalesOrderID
-		Me.ServiceContractID = ServiceContractID
-		Me.CompositeOwnerClientID = CompositeOwnerClientID
-		Me.ReturnReasonID = ReturnReasonID
-
-	End Sub
 #End Region
 
 End Class
@@ -161,18 +89,18 @@ Public Class API
 		Dim CompositeUsername As String = Nothing
 
 		' Recorded before any check, so calls refused below still update activity.
-		Helpers.APSV.LastActivityDateTime = Date.Now
+		Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
 		Try
 
 			' A web call with no WebUID ends here. The cache is neither read nor pruned.
-			If Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue Then
+			If Common.Helpers.APSV.IsWeb AndAlso Not WebUID.HasValue Then
 				theCacheItem.Finalise(Nothing, Nothing, Nothing, Nothing, Nothing, True)
 				Return theCacheItem
 			End If
 
 			If WebUID.HasValue Then
-				Dim theSecurityDAL = Helpers.APSV.DataLayer.DBUser_DALSecurity
+				Dim theSecurityDAL = Common.Helpers.APSV.DataLayer.DBUser_DALSecurity
 				Dim securityCacheItem = theSecurityDAL.Get(WebUID)
 				If Not securityCacheItem.Success Then
 					' CompositeUsername is still Nothing here, so the failure is finalised without
@@ -197,16 +125,16 @@ Public Class API
 				If item.IsMaxRows Then
 
 					'check if IsMaxRows to ensure criteria is greater of equal to
-					If Helpers.GeneralHelpers.ExactMatch(item.AssetMatchTypeID, AssetMatchTypeID) AndAlso _
-					 Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) AndAlso _
-					  Helpers.GeneralHelpers.ExactMatch(item.AssetTypeID, AssetTypeID) AndAlso _
-					   Helpers.GeneralHelpers.ExactMatch(item.ConsignmentClientID, ConsignmentClientID) AndAlso _
-					    Helpers.GeneralHelpers.ExactMatch(item.HasCheckInPhoto, HasCheckInPhoto) AndAlso _
-					     Helpers.GeneralHelpers.ExactMatch(item.LocationID, LocationID) AndAlso _
-					      Helpers.GeneralHelpers.ExactMatch(item.SalesOrderID, SalesOrderID) AndAlso _
-					       Helpers.GeneralHelpers.ExactMatch(item.ServiceContractID, ServiceContractID) AndAlso _
-					        Helpers.GeneralHelpers.ExactMatch(item.CompositeOwnerClientID, CompositeOwnerClientID) AndAlso _
-					         Helpers.GeneralHelpers.ExactMatch(item.ReturnReasonID, ReturnReasonID) Then
+					If Common.Helpers.GeneralHelpers.ExactMatch(item.AssetMatchTypeID, AssetMatchTypeID) AndAlso _
+					 Common.Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) AndAlso _
+					  Common.Helpers.GeneralHelpers.ExactMatch(item.AssetTypeID, AssetTypeID) AndAlso _
+					   Common.Helpers.GeneralHelpers.ExactMatch(item.ConsignmentClientID, ConsignmentClientID) AndAlso _
+					    Common.Helpers.GeneralHelpers.ExactMatch(item.HasCheckInPhoto, HasCheckInPhoto) AndAlso _
+					     Common.Helpers.GeneralHelpers.ExactMatch(item.LocationID, LocationID) AndAlso _
+					      Common.Helpers.GeneralHelpers.ExactMatch(item.SalesOrderID, SalesOrderID) AndAlso _
+					       Common.Helpers.GeneralHelpers.ExactMatch(item.ServiceContractID, ServiceContractID) AndAlso _
+					        Common.Helpers.GeneralHelpers.ExactMatch(item.CompositeOwnerClientID, CompositeOwnerClientID) AndAlso _
+					         Common.Helpers.GeneralHelpers.ExactMatch(item.ReturnReasonID, ReturnReasonID) Then
 						theCacheItem = item
 						Exit For
 					End If
@@ -214,16 +142,16 @@ Public Class API
 				Else
 
 					'check if not(IsMaxRows) to ensure criteria is exact match
-					If Helpers.GeneralHelpers.ExactMatch(item.AssetMatchTypeID, AssetMatchTypeID) AndAlso _
-					 Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) AndAlso _
-					  Helpers.GeneralHelpers.ExactMatch(item.AssetTypeID, AssetTypeID) AndAlso _
-					   Helpers.GeneralHelpers.ExactMatch(item.ConsignmentClientID, ConsignmentClientID) AndAlso _
+					If Common.Helpers.GeneralHelpers.ExactMatch(item.AssetMatchTypeID, AssetMatchTypeID) AndAlso _
+					 Common.Helpers.GeneralHelpers.ExactMatch(item.AssetModelID, AssetModelID) AndAlso _
+					  Common.Helpers.GeneralHelpers.ExactMatch(item.AssetTypeID, AssetTypeID) AndAlso _
+					   Common.Helpers.GeneralHelpers.ExactMatch(item.ConsignmentClientID, ConsignmentClientID) AndAlso _
 					    item.HasCheckInPhoto = HasCheckInPhoto AndAlso _
-					     Helpers.GeneralHelpers.ExactMatch(item.LocationID, LocationID) AndAlso _
-					      Helpers.GeneralHelpers.ExactMatch(item.SalesOrderID, SalesOrderID) AndAlso _
-					       Helpers.GeneralHelpers.ExactMatch(item.ServiceContractID, ServiceContractID) AndAlso _
-					        Helpers.GeneralHelpers.ExactMatch(item.CompositeOwnerClientID, CompositeOwnerClientID) AndAlso _
-					         Helpers.GeneralHelpers.ExactMatch(item.ReturnReasonID, ReturnReasonID) Then
+					     Common.Helpers.GeneralHelpers.ExactMatch(item.LocationID, LocationID) AndAlso _
+					      Common.Helpers.GeneralHelpers.ExactMatch(item.SalesOrderID, SalesOrderID) AndAlso _
+					       Common.Helpers.GeneralHelpers.ExactMatch(item.ServiceContractID, ServiceContractID) AndAlso _
+					        Common.Helpers.GeneralHelpers.ExactMatch(item.CompositeOwnerClientID, CompositeOwnerClientID) AndAlso _
+					         Common.Helpers.GeneralHelpers.ExactMatch(item.ReturnReasonID, ReturnReasonID) Then
 						theCacheItem = item
 						Exit For
 					End If
@@ -241,9 +169,9 @@ Public Class API
 				theCacheItem.CacheItemID = Date.Now.Ticks
 				' The same key feeds the timeout, the expiry and the row cap, so all three
 				' settings stay in step for this query.
-				theCacheItem.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(20722)
-				theCacheItem.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(20722)
-				theCacheItem.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(20722)
+				theCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20722)
+				theCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20722)
+				theCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20722)
 
 				Dim theDatabase As New Framework.Connection
 				Dim theCommand As SqlCommand
@@ -255,7 +183,7 @@ Public Class API
 
 				Try
 
-					Helpers.APSV.ShowDALHourGlass?.Invoke()
+					Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
 
 					If Not theDatabase.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 						Throw New Exception(theDatabase.ConnectionError)
@@ -314,7 +242,7 @@ Public Class API
 
 			' Capped results raise this callback on cache hits too, not only when freshly queried.
 			If theCacheItem.IsMaxRows Then
-				Helpers.APSV.HandleDALIsMaxRows?.Invoke(theCacheItem)
+				Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(theCacheItem)
 			End If
 
 			Return theCacheItem
@@ -322,7 +250,7 @@ Public Class API
 		Finally
 			' Always runs, including the early web and security returns where the hourglass was
 			' never shown.
-			Helpers.APSV.HideDALHourGlass?.Invoke()
+			Common.Helpers.APSV.HideDALHourGlass?.Invoke()
 		End Try
 
 	End Function

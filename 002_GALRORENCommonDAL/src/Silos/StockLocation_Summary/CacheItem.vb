@@ -19,9 +19,9 @@ Namespace Silos.StockLocation_Summary
     Public ReadOnly Property SQLParameters() As List(Of Microsoft.Data.SqlClient.SqlParameter)
       Get
         Return New List(Of Microsoft.Data.SqlClient.SqlParameter) From {
-          ParameterHelper.CreateParameter("LocationID", Data.SqlDbType.Int, Data.ParameterDirection.Input, LocationID),
-          ParameterHelper.CreateParameter("HasAsset", Data.SqlDbType.Bit, Data.ParameterDirection.Input, HasAsset),
-          ParameterHelper.CreateParameter("HasNoAsset", Data.SqlDbType.Bit, Data.ParameterDirection.Input, HasNoAsset)
+          ParameterHelper.CreateParameter("LocationID", SqlDbType.Int, ParameterDirection.Input, LocationID),
+          ParameterHelper.CreateParameter("HasAsset", SqlDbType.Bit, ParameterDirection.Input, HasAsset),
+          ParameterHelper.CreateParameter("HasNoAsset", SqlDbType.Bit, ParameterDirection.Input, HasNoAsset)
         }
       End Get
     End Property

@@ -34,7 +34,7 @@ Namespace Silos.StockTake
 
       Dim errMessage As String = Nothing
 
-      Helpers.APSV.LastActivityDateTime = DateTime.Now
+      Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
       Try
 
@@ -47,14 +47,14 @@ Namespace Silos.StockTake
         'then use that. return the most recent result
         For Each item In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime)
           If item.IsMaxRows = True Then
-            If Helpers.GeneralHelpers.ExactMatch(item.StocktakeID, StocktakeID) Then
+            If Common.Helpers.GeneralHelpers.ExactMatch(item.StocktakeID, StocktakeID) Then
               cacheItm = item
               Exit For
             End If
           Else
             ' There is no rule that a Nothing entry matches every ID. Get returns the cached table
             ' unfiltered, so only an exact parameter match is valid.
-            If (Helpers.GeneralHelpers.ExactMatch(item.StocktakeID, StocktakeID)) _
+            If (Common.Helpers.GeneralHelpers.ExactMatch(item.StocktakeID, StocktakeID)) _
             Then
               cacheItm = item
               Exit For
@@ -65,9 +65,9 @@ Namespace Silos.StockTake
         If cacheItm.MasterData Is Nothing Then
 
           cacheItm.CacheItemID = DateTime.Now.Ticks
-          cacheItm.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(CacheTypeENUM.StockTake)
-          cacheItm.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(CacheTypeENUM.StockTake)
-          cacheItm.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(CacheTypeENUM.StockTake)
+          cacheItm.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20772)
+          cacheItm.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20772)
+          cacheItm.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20772)
           Dim GALRORENConnection As New Framework.Connection
           Dim dbCommand As SqlCommand
           Dim sqlDA = New SqlDataAdapter
@@ -78,7 +78,7 @@ Namespace Silos.StockTake
 
           Try
 
-            Helpers.APSV.ShowDALHourGlass?.Invoke
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke
 
             If Not GALRORENConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
               Throw New Exception(GALRORENConnection.ConnectionError)
@@ -140,7 +140,7 @@ Namespace Silos.StockTake
         End If
 
         If cacheItm.IsMaxRows = True Then
-          Helpers.APSV.HandleDALIsMaxRows?.Invoke(cacheItm)
+          Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(cacheItm)
         End If
 
         ' This is the cached instance itself, so any change a caller makes to MasterData affects
@@ -148,7 +148,7 @@ Namespace Silos.StockTake
         Return cacheItm
 
       Finally
-        Helpers.APSV.HideDALHourGlass?.Invoke
+        Common.Helpers.APSV.HideDALHourGlass?.Invoke
 
 
       End Try
@@ -166,7 +166,7 @@ Namespace Silos.StockTake
       Dim Parameters As New List(Of SqlParameter)
       Dim errMessage As String = Nothing
 
-      Helpers.APSV.LastActivityDateTime = DateTime.Now
+      Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
       Try
 
@@ -186,7 +186,7 @@ Namespace Silos.StockTake
 
         ' Shown inside the outer Try, so the Finally always hides it, even when building
         ' parameters throws.
-        Helpers.APSV.ShowDALHourGlass?.Invoke
+        Common.Helpers.APSV.ShowDALHourGlass?.Invoke
 
         Dim GALRORENConnection As New Framework.Connection
         Dim dbCommand As SqlCommand
@@ -203,7 +203,7 @@ Namespace Silos.StockTake
           dbCommand = New SqlCommand With {
             .Connection = GALRORENConnection.Conn,
             .CommandType = CommandType.StoredProcedure,
-            .CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(CacheTypeENUM.StockTakeLocation),
+            .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20776),
             .CommandText = procParams.ProcName
           }
 
@@ -220,8 +220,8 @@ Namespace Silos.StockTake
           End If
 
           ' Only non-web processes record the expiry through DBWebCacheExpiry.
-          If Helpers.APSV.IsWeb = False Then
-            Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(CacheTypeENUM.StockTakeLocation)
+          If Common.Helpers.APSV.IsWeb = False Then
+            Common.Helpers.APSV.DataLayer.DBWebCacheExpiry.Save(20776)
           End If
           ' If the expiry save throws, the general Catch records a failure even though the
           ' procedure already ran.
@@ -252,7 +252,7 @@ Namespace Silos.StockTake
         Return procParams
 
       Finally
-        Helpers.APSV.HideDALHourGlass?.Invoke
+        Common.Helpers.APSV.HideDALHourGlass?.Invoke
 
       End Try
 

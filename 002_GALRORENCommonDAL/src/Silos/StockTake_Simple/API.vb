@@ -115,9 +115,9 @@ Namespace Silos.StockTake_Simple
                 If ci.MasterData Is Nothing Then
 
                     ci.CacheItemID = Date.Now.Ticks
-                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(DALFunction.StockTake_Simple_Get)
-                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(DALFunction.StockTake_Simple_Get)
-                    ci.MaxRows = APSV.DataLayer.GetMaxRows(DALFunction.StockTake_Simple_Get)
+                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20805)
+                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20805)
+                    ci.MaxRows = APSV.DataLayer.GetMaxRows(20805)
 
                     'Fetch data from SQL
                     Dim conn As New Framework.Connection

@@ -89,7 +89,7 @@ End Sub
     				cmd.ExecuteNonQuery()
     				' Outside web mode, the table's cache expiry is saved only after the procedure
     				' ran without error.
-    				If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(Constants.Enums.APITable.StocktakeStockLocation_Complete)
+    				If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(20779)
     				rslt.Finalise(trans, lStartTicks, Nothing, Nothing, Nothing, False)
     			Catch exSql As Microsoft.Data.SqlClient.SqlException
     				' SqlException is caught before the general Exception so that server errors

@@ -76,7 +76,7 @@ Namespace Silos.StocktakeStockLocation_StockCage
                     sc = New Microsoft.Data.SqlClient.SqlCommand
                     sc.Connection = dbCon.Conn
                     sc.CommandType = System.Data.CommandType.StoredProcedure
-                    sc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(_GeneratedProcedureName.usp_SaveStocktakeStockLocation_StockCage)
+                    sc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20788)
                     sc.CommandText = res.ProcName
                     sc.Parameters.AddRange(pl.ToArray)
                     sc.ExecuteNonQuery()
@@ -89,7 +89,7 @@ Namespace Silos.StocktakeStockLocation_StockCage
                     End If
 
                     ' Web cache expiry is recorded only outside web hosting.
-                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(_GeneratedProcedureName.usp_SaveStocktakeStockLocation_StockCage)
+                    If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(20788)
 
                     res.Finalise(err, st)
 

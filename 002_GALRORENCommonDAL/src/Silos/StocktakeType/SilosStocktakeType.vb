@@ -36,7 +36,7 @@ Namespace Silos.StocktakeType
 
       Dim errMessage As String = Nothing
 
-      Helpers.APSV.LastActivityDateTime = DateTime.Now
+      Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 
       Try
 
@@ -53,12 +53,12 @@ Namespace Silos.StocktakeType
           ' identical ID. A complete result fetched with no ID holds every type, so it can serve
           ' any ID because ApplyLinq filters it afterwards.
           If item.IsMaxRows = True Then
-            If Helpers.GeneralHelpers.ExactMatch(item.StocktakeTypeID, StocktakeTypeID) Then
+            If Common.Helpers.GeneralHelpers.ExactMatch(item.StocktakeTypeID, StocktakeTypeID) Then
               cacheItm = item
               Exit For
             End If
           Else
-            If (item.StocktakeTypeID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(item.StocktakeTypeID, StocktakeTypeID)) _
+            If (item.StocktakeTypeID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.StocktakeTypeID, StocktakeTypeID)) _
             Then
               cacheItm = item
               Exit For
@@ -70,9 +70,9 @@ Namespace Silos.StocktakeType
         If cacheItm.MasterData Is Nothing Then
 
           cacheItm.CacheItemID = DateTime.Now.Ticks
-          cacheItm.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(CacheTypeENUM.StocktakeType)
-          cacheItm.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(CacheTypeENUM.StocktakeType)
-          cacheItm.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(CacheTypeENUM.StocktakeType)
+          cacheItm.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20784)
+          cacheItm.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20784)
+          cacheItm.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20784)
           Dim GALRORENConnection As New Framework.Connection
           Dim dbCommand As SqlCommand
           Dim sqlDA = New SqlDataAdapter
@@ -83,7 +83,7 @@ Namespace Silos.StocktakeType
 
           Try
 
-            Helpers.APSV.ShowDALHourGlass?.Invoke
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke
 
             If Not GALRORENConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
               Throw New Exception(GALRORENConnection.ConnectionError)
@@ -151,14 +151,14 @@ Namespace Silos.StocktakeType
 
         ' This also runs when a cached truncated entry is reused.
         If cacheItm.IsMaxRows = True Then
-          Helpers.APSV.HandleDALIsMaxRows?.Invoke(cacheItm)
+          Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(cacheItm)
         End If
 
         ' Callers get a filtered copy, not the cached table.
         Return cacheItm.ApplyLinq(StocktakeTypeID)
 
       Finally
-        Helpers.APSV.HideDALHourGlass?.Invoke
+        Common.Helpers.APSV.HideDALHourGlass?.Invoke
 
 
       End Try

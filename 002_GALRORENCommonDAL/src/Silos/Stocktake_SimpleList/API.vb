@@ -74,9 +74,9 @@ Public Class API
             'If no match then create a new entry in the cache
             If networkItem.MasterData Is Nothing Then
                 networkItem.CacheItemID = DateTime.Now.Ticks
-                networkItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(DataLayer.CacheType.Stocktake_SimpleList)
-                networkItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(DataLayer.CacheType.Stocktake_SimpleList)
-                networkItem.MaxRows = APSV.DataLayer.GetMaxRows(DataLayer.CacheType.Stocktake_SimpleList)
+                networkItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20813)
+                networkItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20813)
+                networkItem.MaxRows = APSV.DataLayer.GetMaxRows(20813)
 
                 Dim dbConn As New Connection
                 Dim dbcmd As SqlCommand

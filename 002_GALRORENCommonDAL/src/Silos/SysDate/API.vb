@@ -65,9 +65,9 @@ Namespace Silos.SysDate
 
                     ' The current tick count becomes the item's ID, which CacheExists looks up.
                     ci.CacheItemID = Date.Now.Ticks
-                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(DALFunction.SysDate_Get)
-                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(DALFunction.SysDate_Get)
-                    ci.MaxRows = APSV.DataLayer.GetMaxRows(DALFunction.SysDate_Get)
+                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16105)
+                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16105)
+                    ci.MaxRows = APSV.DataLayer.GetMaxRows(16105)
 
                     'Fetch data from SQL
                     Dim conn As New Framework.Connection

@@ -63,9 +63,9 @@ Namespace Silos.SysDateTime
 
                     ' The current tick count becomes the item's ID, which CacheExists looks up.
                     ci.CacheItemID = Date.Now.Ticks
-                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(DALFunction.SysDateTime_Get)
-                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(DALFunction.SysDateTime_Get)
-                    ci.MaxRows = APSV.DataLayer.GetMaxRows(DALFunction.SysDateTime_Get)
+                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16106)
+                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16106)
+                    ci.MaxRows = APSV.DataLayer.GetMaxRows(16106)
 
                     'Fetch data from SQL
                     Dim conn As New Framework.Connection

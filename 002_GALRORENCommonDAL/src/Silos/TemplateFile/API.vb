@@ -25,7 +25,7 @@ Public Class API
             .RootDisplayName = "TemplateFile"
         }
         Dim sortExpression As String = Nothing ' eg "RegistrationDate desc"
-        Helpers.APSV.LastActivityDateTime = Date.Now
+        Common.Helpers.APSV.LastActivityDateTime = Date.Now
         ' The Finally hides the busy indicator on every return path, cache hits included.
         Try
             'clear out items which have expired...
@@ -39,14 +39,14 @@ Public Class API
                 ' A capped row set may lack rows, so it is reused only for the same TemplateFileID
                 ' per ExactMatch.
                 If item.IsMaxRows Then
-                    If Helpers.GeneralHelpers.ExactMatch(item.TemplateFileID, TemplateFileID) Then
+                    If Common.Helpers.GeneralHelpers.ExactMatch(item.TemplateFileID, TemplateFileID) Then
                         proc = item
                         Exit For
                     End If
                 Else
                     ' An uncapped entry loaded with no TemplateFileID holds every row, so any
                     ' request can be filtered from it.
-                    If item.TemplateFileID Is Nothing OrElse Helpers.GeneralHelpers.ExactMatch(item.TemplateFileID, TemplateFileID) Then
+                    If item.TemplateFileID Is Nothing OrElse Common.Helpers.GeneralHelpers.ExactMatch(item.TemplateFileID, TemplateFileID) Then
                         proc = item
                         Exit For
                     End If
@@ -57,9 +57,9 @@ Public Class API
                 ' Reaching here means no cached entry matched and proc is still the fresh item
                 ' built above.
                 proc.CacheItemID = Date.Now.Ticks
-                proc.QueryTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(19310)
-                proc.CacheExpiryMins = Helpers.APSV.DataLayer.GetCacheExpiryMins(19310)
-                proc.MaxRows = Helpers.APSV.DataLayer.GetMaxRows(19310)
+                proc.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19310)
+                proc.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19310)
+                proc.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(19310)
                 Dim oConn As New Framework.Connection
                 Dim oCmd As SqlCommand
                 Dim da As New SqlDataAdapter
@@ -68,7 +68,7 @@ Public Class API
                 ' Records the call's arguments on the cache item.
                 proc.Parameters = proc.SQLParameters
                 Try
-                    Helpers.APSV.ShowDALHourGlass?.Invoke()
+                    Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
                     If oConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                         Throw New Exception(oConn.ConnectionError)
                     End If
@@ -100,9 +100,9 @@ Public Class API
                     CacheItemList.Add(proc)
                     proc.Finalise(sortExpression, cacheItemID)
                 Catch sqlex As SqlException
-                    proc.Finalise(sortExpression, cacheItemID, sqlex:=sqlex)
+                    proc.Finalise(sortExpression, cacheItemID, sqlException:=sqlex)
                 Catch ex As Exception
-                    proc.Finalise(sortExpression, cacheItemID, ex:=ex)
+                    proc.Finalise(sortExpression, cacheItemID, exception:=ex)
                 Finally
                     If oConn IsNot Nothing Then oConn.CloseConn()
                     oConn.Dispose()
@@ -112,19 +112,19 @@ Public Class API
                 If proc.Success = False Then Return proc
             End If
             ' Fires for capped cache hits as well as fresh capped loads.
-            If proc.IsMaxRows Then Helpers.APSV.HandleDALIsMaxRows?.Invoke(proc)
+            If proc.IsMaxRows Then Common.Helpers.APSV.HandleDALIsMaxRows?.Invoke(proc)
             ' Callers get a filtered copy, so the cached MasterData is never handed out or
             ' altered.
             Return proc.ApplyLinq(TemplateFileID:=TemplateFileID)
         Finally
-            Helpers.APSV.HideDALHourGlass?.Invoke()
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke()
         End Try
     End Function
 
     Public Function Save(FileRefID As Integer?, TemplateDesc As String, TemplateFileID As Integer?, TemplateName As String) As Framework.ProcResult
         Dim params As New List(Of SqlParameter)
         Dim sortExpression As String = Nothing ' eg "RegistrationDate desc"
-        Helpers.APSV.LastActivityDateTime = Date.Now
+        Common.Helpers.APSV.LastActivityDateTime = Date.Now
         Try
             params.Add(DAL.Helpers.ParameterHelper.CreateParameter("FileRefID", SqlDbType.Int, ParameterDirection.Input, FileRefID))
             params.Add(DAL.Helpers.ParameterHelper.CreateParameter("TemplateDesc", SqlDbType.VarChar, ParameterDirection.Input, TemplateDesc))
@@ -132,7 +132,7 @@ Public Class API
             params.Add(DAL.Helpers.ParameterHelper.CreateParameter("TemplateFileID", SqlDbType.Int, ParameterDirection.InputOutput, TemplateFileID))
             params.Add(DAL.Helpers.ParameterHelper.CreateParameter("TemplateName", SqlDbType.VarChar, ParameterDirection.Input, TemplateName))
             Dim proc As New Framework.ProcResult With {.ProcName = "usp_SaveTemplateFile", .RootName = "TemplateFile", .Parameters = params, .ProcType = DAL.Constants.Enums.ProcType.SAVE}
-            Helpers.APSV.ShowDALHourGlass?.Invoke()
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
             Dim oConn As New Framework.Connection
             Dim oCmd As SqlCommand
             Dim cacheItemID = Date.Now.Ticks
@@ -143,7 +143,7 @@ Public Class API
                 oCmd = New SqlCommand With {
                     .Connection = oConn.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(19311),
+                    .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19311),
                     .CommandText = proc.ProcName
                 }
                 oCmd.Parameters.AddRange(params.ToArray)
@@ -156,9 +156,9 @@ Public Class API
                 End If
                 proc.Finalise(sortExpression, cacheItemID)
             Catch sqlex As SqlException
-                proc.Finalise(sortExpression, cacheItemID, sqlex:=sqlex)
+                proc.Finalise(sortExpression, cacheItemID, sqlException:=sqlex)
             Catch ex As Exception
-                proc.Finalise(sortExpression, cacheItemID, ex:=ex)
+                proc.Finalise(sortExpression, cacheItemID, exception:=ex)
             Finally
                 ' Runs in Finally, so both caches are emptied even when the save fails.
                 CacheExpiry.ExpireSaveRelatedCache()
@@ -167,18 +167,18 @@ Public Class API
             End Try
             Return proc
         Finally
-            Helpers.APSV.HideDALHourGlass?.Invoke()
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke()
         End Try
     End Function
 
     Public Function Delete(TemplateFileID As Integer?) As Framework.ProcResult
         Dim params As New List(Of SqlParameter)
         Dim sortExpression As String = Nothing ' eg "RegistrationDate desc"
-        Helpers.APSV.LastActivityDateTime = Date.Now
+        Common.Helpers.APSV.LastActivityDateTime = Date.Now
         Try
             params.Add(DAL.Helpers.ParameterHelper.CreateParameter("TemplateFileID", SqlDbType.Int, ParameterDirection.Input, TemplateFileID))
             Dim proc As New Framework.ProcResult With {.ProcName = "usp_DeleteTemplateFile", .RootName = "TemplateFile", .Parameters = params, .ProcType = DAL.Constants.Enums.ProcType.DELETE}
-            Helpers.APSV.ShowDALHourGlass?.Invoke()
+            Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
             Dim oConn As New Framework.Connection
             Dim oCmd As SqlCommand
             Dim cacheItemID = Date.Now.Ticks
@@ -189,16 +189,16 @@ Public Class API
                 oCmd = New SqlCommand With {
                     .Connection = oConn.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = Helpers.APSV.DataLayer.GetQueryTimeout(19309),
+                    .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19309),
                     .CommandText = proc.ProcName
                 }
                 oCmd.Parameters.AddRange(params.ToArray)
                 oCmd.ExecuteNonQuery()
                 proc.Finalise(sortExpression, cacheItemID)
             Catch sqlex As SqlException
-                proc.Finalise(sortExpression, cacheItemID, sqlex:=sqlex)
+                proc.Finalise(sortExpression, cacheItemID, sqlException:=sqlex)
             Catch ex As Exception
-                proc.Finalise(sortExpression, cacheItemID, ex:=ex)
+                proc.Finalise(sortExpression, cacheItemID, exception:=ex)
             Finally
                 ' Runs in Finally, so both caches are emptied even when the delete fails.
                 CacheExpiry.ExpireDeleteRelatedCache()
@@ -207,7 +207,7 @@ Public Class API
             End Try
             Return proc
         Finally
-            Helpers.APSV.HideDALHourGlass?.Invoke()
+            Common.Helpers.APSV.HideDALHourGlass?.Invoke()
         End Try
     End Function
 

@@ -6,13 +6,13 @@ Namespace Silos.TemplateFile
 ''' </summary>
 Public Class CacheExpiry
     Public Shared Sub ExpireSaveRelatedCache()
-        Helpers.APSV.DataLayer.FileRef_OrphanList.CacheItemList.Clear()
-        Helpers.APSV.DataLayer.TemplateFile.CacheItemList.Clear()
+        Common.Helpers.APSV.DataLayer.FileRef_OrphanList.CacheItemList.Clear()
+        Common.Helpers.APSV.DataLayer.TemplateFile.CacheItemList.Clear()
     End Sub
 
     Public Shared Sub ExpireDeleteRelatedCache()
-        Helpers.APSV.DataLayer.FileRef_OrphanList.CacheItemList.Clear()
-        Helpers.APSV.DataLayer.TemplateFile.CacheItemList.Clear()
+        Common.Helpers.APSV.DataLayer.FileRef_OrphanList.CacheItemList.Clear()
+        Common.Helpers.APSV.DataLayer.TemplateFile.CacheItemList.Clear()
     End Sub
 End Class
 End Namespace

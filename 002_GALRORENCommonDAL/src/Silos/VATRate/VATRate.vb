@@ -124,9 +124,9 @@ Namespace Silos.VATRate
                         result.Finalise(errLocation, start)
 
                     Catch ex As SqlException
-                        result.Finalise(errLocation, start, exSQL:=ex)
+                        result.Finalise(errLocation, start, sqlException:=ex)
                     Catch ex As Exception
-                        result.Finalise(errLocation, start, ex:=ex)
+                        result.Finalise(errLocation, start, exception:=ex)
                     Finally
                         If conn IsNot Nothing Then conn.CloseConn()
                         conn.Dispose()
@@ -198,9 +198,9 @@ Namespace Silos.VATRate
                     result.Finalise(errLocation, start)
 
                 Catch ex As SqlException
-                    result.Finalise(errLocation, start, exSQL:=ex)
+                    result.Finalise(errLocation, start, sqlException:=ex)
                 Catch ex As Exception
-                    result.Finalise(errLocation, start, ex:=ex)
+                    result.Finalise(errLocation, start, exception:=ex)
                 Finally
                     'expire any cache that is related to the tables that have been updated
                     CacheExpiry.ExpireSaveRelatedCache()
@@ -253,9 +253,9 @@ Namespace Silos.VATRate
                     result.Finalise(errLocation, start)
 
                 Catch ex As SqlException
-                    result.Finalise(errLocation, start, exSQL:=ex)
+                    result.Finalise(errLocation, start, sqlException:=ex)
                 Catch ex As Exception
-                    result.Finalise(errLocation, start, ex:=ex)
+                    result.Finalise(errLocation, start, exception:=ex)
                 Finally
                     'expire any cache that is related to the tables that have been updated
                     CacheExpiry.ExpireDeleteRelatedCache()

@@ -107,9 +107,9 @@ Namespace Silos.VATType
                         result.Finalise(errLocation, start)
 
                     Catch ex As SqlException
-                        result.Finalise(errLocation, start, exSQL:=ex)
+                        result.Finalise(errLocation, start, sqlException:=ex)
                     Catch ex As Exception
-                        result.Finalise(errLocation, start, ex:=ex)
+                        result.Finalise(errLocation, start, exception:=ex)
                     Finally
                         If conn IsNot Nothing Then conn.CloseConn()
                         conn.Dispose()

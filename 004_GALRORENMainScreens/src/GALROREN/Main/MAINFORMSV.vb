@@ -14,6 +14,7 @@ Namespace Global.GALROREN.Main
         ''' </summary>
         Sub New()
             CustomMAINFORMSV.InitialiseMAINFORMSV()
+            Models.AppInstance.ApplyLocalSettings(AppInstances)
         End Sub
 
     End Module

@@ -85,7 +85,7 @@ Namespace Global.GALROREN.Common.Helpers
         Public Property FileName As String
 
         Public Sub New(ByVal fileRefID As Integer?, ByVal fileName As String)
-            MyBase.New(Nothing, Nothing, False, Nothing, Nothing)
+            MyBase.New(criticalErrorMessage:=Nothing, Nothing, False, Nothing, Nothing)
             Me.FileRefID = fileRefID
             Me.FileName = fileName
         End Sub

@@ -83,10 +83,10 @@ Namespace Global.GALROREN.Common.Helpers
                                                      Convert.ToDecimal(height))
 
                         If widthRatio > heightRatio Then
-                            images.Item(0).Resize(width, Decimal.Divide(images.Item(0).Height, widthRatio))
+                            images.Item(0).Resize(CUInt(width), CUInt(Decimal.Divide(images.Item(0).Height, widthRatio)))
 
                         Else
-                            images.Item(0).Resize(Decimal.Divide(images.Item(0).Width, heightRatio), height)
+                            images.Item(0).Resize(CUInt(Decimal.Divide(images.Item(0).Width, heightRatio)), CUInt(height))
 
                         End If
 
@@ -96,13 +96,13 @@ Namespace Global.GALROREN.Common.Helpers
                         Dim widthRatio = Decimal.Divide(Convert.ToDecimal(images.Item(0).Width),
                                                     Convert.ToDecimal(width))
 
-                        images.Item(0).Resize(width, Decimal.Divide(images.Item(0).Height, widthRatio))
+                        images.Item(0).Resize(CUInt(width), CUInt(Decimal.Divide(images.Item(0).Height, widthRatio)))
 
                     ElseIf height.HasValue Then
                         Dim heightRatio = Decimal.Divide(Convert.ToDecimal(images.Item(0).Height),
                                                      Convert.ToDecimal(height))
 
-                        images.Item(0).Resize(Decimal.Divide(images.Item(0).Width, heightRatio), height)
+                        images.Item(0).Resize(CUInt(Decimal.Divide(images.Item(0).Width, heightRatio)), CUInt(height))
 
                     End If
 

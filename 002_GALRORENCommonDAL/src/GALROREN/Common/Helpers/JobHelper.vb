@@ -74,7 +74,7 @@ Public Class JobHelper
 
             Dim backupFolder As String = ._backupFileFolder
 
-            Dim fileDate As String = dtCacheItem.Data.Rows(0).Field(Of DateTime)(LocalDateTime.Fields.LOCALDATETIME).ToString("yyyy_MM_dd_HHmm")
+            Dim fileDate As String = dtCacheItem.Data.Rows(0).Field(Of DateTime)(DAL.Silos.LocalDateTime.Fields.LOCALDATETIME).ToString("yyyy_MM_dd_HHmm")
 
             Dim backupFile As String = Path.Combine(backupFolder, String.Format("{0}_{1}.bak", ._toDatabaseName, fileDate))
 

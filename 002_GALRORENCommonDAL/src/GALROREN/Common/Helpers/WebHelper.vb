@@ -62,7 +62,7 @@ Namespace Global.GALROREN.Common.Helpers
                 Return New Structures.JobHelperResult(ex.Message, Nothing, False, Nothing, Nothing)
             End Try
 
-            Return New Structures.JobHelperResult(Nothing, Nothing, False, Nothing, Nothing)
+            Return New Structures.JobHelperResult(criticalErrorMessage:=Nothing, Nothing, False, Nothing, Nothing)
         End Function
 
 #End Region
@@ -91,7 +91,7 @@ Namespace Global.GALROREN.Common.Helpers
                 Return New Structures.JobHelperResult(ex.Message, Nothing, False, Nothing, Nothing)
             End Try
 
-            Return New Structures.JobHelperResult(Nothing, Nothing, False, Nothing, Nothing)
+            Return New Structures.JobHelperResult(criticalErrorMessage:=Nothing, Nothing, False, Nothing, Nothing)
         End Function
 
 #End Region

@@ -65,7 +65,7 @@ Namespace Global.GALROREN.Common.Helpers
         APSV.HideProcessHourGlass?.Invoke()
       End Try
 
-      Return New Structures.JobHelperResult(Nothing, Nothing, False, Nothing, Nothing)
+      Return New Structures.JobHelperResult(criticalErrorMessage:=Nothing, Nothing, False, Nothing, Nothing)
 
     End Function
 

@@ -23,7 +23,7 @@ Namespace Global.GALROREN.Common.Jobs
       ' could change it.
       gracePeriod = 30
       procResult = DataLayer.Address_DeleteOrphans.Execute(gracePeriod)
-      If Not procResult.Success Then Return AddErrorAndStop(procResult)
+      If Not procResult.Success Then Return JobCriticalErrorResult(procResult)
       If procResult.HasInformation Then AddInfo(procResult.InformationString, True)
 
       Return JobCompletionResult

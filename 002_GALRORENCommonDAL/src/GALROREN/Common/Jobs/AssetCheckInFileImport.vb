@@ -30,23 +30,23 @@ Namespace Global.GALROREN.Common.Jobs
     Public Overrides Function Execute() As JobExecutionResult
       Dim jobID? As Integer = DBScheduleJobDataRow.Field(Of Integer?)(DAL.Silos.DBScheduleJob.Fields.JOBID)
       Dim config As CacheItem = APSV.DataLayer.Config.Get
-      If Not config.Success Then Return [Error](config)
-      If Not config.IsSingleRow Then Return [Error](config, True)
+      If Not config.Success Then Return JobCriticalErrorResult(config)
+      If Not config.IsSingleRow Then Return JobCriticalErrorResult(config, True)
       Dim result As SFTPHelperResult = _sftpHelper.ListFolderContents(String.Empty, True)
-      If result.IsCriticalError Then Return [Error](result)
+      If result.IsCriticalError Then Return JobCriticalErrorResult(result)
       _folderCount = result.Folder.Count
       For Each folder As SFTPFolderContent In result.Folder
         ' The blackout is re-checked before every folder, so a long run stops between folders.
         ' Folders not reached stay for the next run.
         Dim blackOut As CacheItem = APSV.DataLayer.DBScheduleJob_IsBlackOutTime.Get(jobID)
-        If Not blackOut.Success Then Return [Error](blackOut)
-        If Not blackOut.IsSingleRow Then Return [Error](blackOut, True)
+        If Not blackOut.Success Then Return JobCriticalErrorResult(blackOut)
+        If Not blackOut.IsSingleRow Then Return JobCriticalErrorResult(blackOut, True)
         If blackOut.Data.Rows(0).Field(Of Boolean)(DAL.Silos.DBScheduleJob_IsBlackOutTime.Fields.ISBLACKOUTTIME) Then
           AddError("The job blackout time has been reached")
           Exit For
         End If
         Dim checkIn As CacheItem = APSV.DataLayer.AssetCheckIn_ByUniqueIdentifier.Get(folder.Name)
-        If Not checkIn.Success Then Return [Error](checkIn)
+        If Not checkIn.Success Then Return JobCriticalErrorResult(checkIn)
         ' An unmatched folder is deleted and counted as an import failure. A failed delete is also
         ' counted separately.
         If Not checkIn.IsSingleRow Then
@@ -85,7 +85,7 @@ Namespace Global.GALROREN.Common.Jobs
             Continue For
           End If
           Dim folderResult As SFTPHelperResult = _sftpHelper.ListFolderContents(folder.Name, False, True)
-          If folderResult.IsCriticalError Then Return [Error](folderResult)
+          If folderResult.IsCriticalError Then Return JobCriticalErrorResult(folderResult)
           ' An empty folder is left in place and its check-in is not completed.
           If folderResult.Folder.Count = 0 Then
             AddWarning($"No files were found in folder '{folder.Name}'")
@@ -107,10 +107,10 @@ Namespace Global.GALROREN.Common.Jobs
           ' stored. Only then is the check-in completed and the folder removed. Files that failed
           ' stay in place.
           folderResult = _sftpHelper.ListFolderContents(folder.Name)
-          If folderResult.IsCriticalError Then Return [Error](folderResult)
+          If folderResult.IsCriticalError Then Return JobCriticalErrorResult(folderResult)
           If folderResult.Folder.Count = 0 Then
             Dim saveResult As ProcResult = APSV.DataLayer.AssetCheckIn_Complete.Execute(assetCheckInID)
-            If Not saveResult.Success Then Return [Error](saveResult)
+            If Not saveResult.Success Then Return JobCriticalErrorResult(saveResult)
             Dim delResult As SFTPHelperResult = _sftpHelper.DeleteFolder(folder.Name)
             If delResult.IsCriticalError Then
               AddError(delResult.CriticalErrorMessage)
@@ -125,9 +125,9 @@ Namespace Global.GALROREN.Common.Jobs
       ' These run after the loop even when the blackout ended it early. They do not run after any
       ' Return [Error] inside the loop.
       Dim proc As ProcResult = APSV.DataLayer.SalesOrderLineFile_Import.Execute
-      If Not proc.Success Then Return [Error](proc)
+      If Not proc.Success Then Return JobCriticalErrorResult(proc)
       proc = APSV.DataLayer.SalesOrderLine_CalcTotals.Execute
-      If Not proc.Success Then Return [Error](proc)
+      If Not proc.Success Then Return JobCriticalErrorResult(proc)
       Return JobCompletionResult
     End Function
 
@@ -157,7 +157,7 @@ Namespace Global.GALROREN.Common.Jobs
       If sftpFileDownload.IsCriticalError Then Return sftpFileDownload
       Dim fileUpload As FileUploadHelperResult = FileUploadHelper.UploadFile(localFile, 4, consignmentClientID,,, True)
       If fileUpload.IsCriticalError Then Return New JobHelperResult($"{"An error occurred while"} uploading the Blob file:{vbCrLf}{vbCrLf}* {fileUpload.CriticalErrorMessage}")
-      Dim result As ProcResult = APSV.DataLayer.AssetCheckInFile.Save(, assetCheckInID, fileUpload.FileRefID)
+      Dim result As ProcResult = APSV.DataLayer.AssetCheckInFile.Save(Nothing, assetCheckInID, fileUpload.FileRefID)
       If Not result.Success Then Return New JobHelperResult(result.ExtendedErrorMessage)
       ' The remote file is deleted only after the blob upload and the database record both
       ' succeed, so a failure at either step leaves the file on the server.

@@ -30,7 +30,7 @@ Namespace Global.GALROREN.Common.Jobs
       AddInfo($"Setting Asset Events to DateTime in Config ...", True)
       Dim execResult As DAL.Framework.ProcResult = APSV.DataLayer.Config_AssetEventToDateTime.Execute
       If Not execResult.Success Then
-        Return [Error](execResult)
+        Return JobCriticalErrorResult(execResult)
       End If
 
       ' ------------------------------------------------------------------------------------------------------------------------
@@ -52,9 +52,9 @@ Namespace Global.GALROREN.Common.Jobs
         ' in place of the export error.
         Dim resultError As Structures.JobHelperResult = SendErrorEmail()
         If resultError.IsCriticalError Then
-          Return [Error](resultError)
+          Return JobCriticalErrorResult(resultError)
         Else
-          Return [Error](result.CriticalErrorMessage)
+          Return JobCriticalErrorResult(result.CriticalErrorMessage)
         End If
       Else
         Dim resultFTP As SFTPHelper.Models.SFTPHelperResult
@@ -67,9 +67,9 @@ Namespace Global.GALROREN.Common.Jobs
           AddInfo($"Sending Asset Events Error email ...", True)
           Dim resultError As Structures.JobHelperResult = SendErrorEmail()
           If resultError.IsCriticalError Then
-            Return [Error](resultError)
+            Return JobCriticalErrorResult(resultError)
           Else
-            Return [Error](CType(resultFTP, Structures.JobHelperResult))
+            Return JobCriticalErrorResult(CType(resultFTP, Structures.JobHelperResult))
           End If
         End If
 
@@ -83,7 +83,7 @@ Namespace Global.GALROREN.Common.Jobs
       ' there was nothing to report.
       execResult = APSV.DataLayer.Config_AssetEventFromDateTime.Execute
       If Not execResult.Success Then
-        Return [Error](execResult)
+        Return JobCriticalErrorResult(execResult)
       End If
 
       ' All done !

@@ -24,7 +24,7 @@ Namespace Global.GALROREN.Common.Jobs
       ' could change it.
       gracePeriod = 1800
       procResult = DataLayer.AssetServiceItem_CodeAndFailureRefresh.Execute(gracePeriod)
-      If Not procResult.Success Then Return AddErrorAndStop(procResult)
+      If Not procResult.Success Then Return JobCriticalErrorResult(procResult)
       If procResult.HasInformation Then AddInfo(procResult.InformationString, True)
 
       Return JobCompletionResult

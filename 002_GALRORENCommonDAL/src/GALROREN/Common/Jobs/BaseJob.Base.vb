@@ -51,7 +51,7 @@ Public MustInherit Class BaseJob
 
     Friend ReadOnly Property ParameterText As String
         Get
-            Return DBScheduleJobDataRow.Field(Of String)(DBScheduleJob.Fields.ParameterText)
+            Return DBScheduleJobDataRow.Field(Of String)(DAL.Silos.DBScheduleJob.Fields.ParameterText)
         End Get
     End Property
     Friend ReadOnly Property EventLogID As Integer?
@@ -65,7 +65,7 @@ Public MustInherit Class BaseJob
     Friend ReadOnly Property ErrorList As New List(Of JobError)
     Protected ReadOnly Property Name As String
         Get
-            Return $"Job ({DBScheduleJobDataRow.Field(Of String)(DBScheduleJob.Fields.JobName)}) - "
+            Return $"Job ({DBScheduleJobDataRow.Field(Of String)(DAL.Silos.DBScheduleJob.Fields.JobName)}) - "
         End Get
     End Property
     ''' <summary>
@@ -325,7 +325,8 @@ Public MustInherit Class BaseJob
     ''' Each call with an event log ID saves the whole result text again, so every line costs a
     ''' save. Helpers receive this method as a delegate, which is why it takes the lock.
     ''' </summary>
-    Protected Sub AddInfo(text As String, Optional lineBreak As Boolean = True, Optional isBold As Boolean = False)
+    Protected Sub AddInfo(text As String, Optional lineBreak As Boolean = True, Optional isBold As Boolean = False, Optional writeToConsole As Boolean = False)
+        If writeToConsole Then Console.WriteLine(text)
         SyncLock _infoText
             If (lineBreak) Then _infoText.AppendLine()
             If (isBold) Then

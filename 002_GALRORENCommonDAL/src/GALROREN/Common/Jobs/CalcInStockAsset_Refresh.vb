@@ -31,7 +31,7 @@ Public Class CalcInStockAsset_Refresh
 
         ' On failure the job returns at once and none of the result's information is logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -31,7 +31,7 @@ Public Class CalcStockLocation_StockAnalysisRefresh
 
         ' A failed result ends the job here, so its information text is never logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -26,13 +26,13 @@ Namespace Global.GALROREN.Common.Jobs
       ' Perform the Validation ... 
       Dim execResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientAssetImport_ValbeTro_Validate.Execute
       If Not execResult.Success Then
-        Return [Error](execResult)
+        Return JobCriticalErrorResult(execResult)
       End If
 
       ' Check - for any Errors/Adds/Updates etc ...
       Dim cacheItem As DAL.Framework.CacheItem = APSV.DataLayer.ClientAsset_ValbeTro_ImportCount.Get
       If Not cacheItem.Success Then
-        Return [Error](cacheItem)
+        Return JobCriticalErrorResult(cacheItem)
       End If
 
       ' An empty count result is not an error. The job completes with no summary lines.

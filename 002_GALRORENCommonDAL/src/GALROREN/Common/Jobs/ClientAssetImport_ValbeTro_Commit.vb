@@ -32,7 +32,7 @@ Public Class ClientAssetImport_ValbeTro_Commit
         ' Failure is returned before the information check, so a failed call's information is not
         ' logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -31,7 +31,7 @@ Public Class ClientAssetImport_ValbeTro_Delete
 
         ' Returns the failure result immediately and skips the information logging below.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -28,15 +28,15 @@ Namespace Global.GALROREN.Common.Jobs
       Dim config As DAL.Framework.CacheItem = APSV.DataLayer.Config.Get
       ' The e-mail body is read from row 0 later, so exactly one config row is required.
       If Not config.Success Then
-        Return [Error](config)
+        Return JobCriticalErrorResult(config)
       ElseIf Not config.IsSingleRow Then
-        Return [Error](config)
+        Return JobCriticalErrorResult(config)
       End If
 
       ' 1. Load all Invoices ready to email ...
       Dim cacheItem As DAL.Framework.CacheItem = APSV.DataLayer.ClientInvoice_EmailList.Get
       If Not cacheItem.Success Then
-        Return [Error](cacheItem)
+        Return JobCriticalErrorResult(cacheItem)
       End If
 
       ' The first failure returns at once. Invoices handled earlier in the loop stay stored or
@@ -61,7 +61,7 @@ Namespace Global.GALROREN.Common.Jobs
 
         If Not report.SaveAsPDF(fullpath:=filePath) Then
           ' Error ...
-          Return [Error](report.ErrorMessage)
+          Return JobCriticalErrorResult(report.ErrorMessage)
         End If
 
         ' Upload the file ...
@@ -69,7 +69,7 @@ Namespace Global.GALROREN.Common.Jobs
 
         ' The file reference is saved for every listed invoice, whether or not it is e-mailed.
         If uploadFileResult.IsCriticalError Then
-          Return [Error](uploadFileResult)
+          Return JobCriticalErrorResult(uploadFileResult)
         Else
 
           ' Save Reference in Database ...
@@ -80,7 +80,7 @@ Namespace Global.GALROREN.Common.Jobs
                                                                                              isCSVFile:=True,
                                                                                              isAttachment:=True)
           If Not procResult.Success Then
-            Return [Error](procResult)
+            Return JobCriticalErrorResult(procResult)
           End If
 
           ' Invoices with this flag off are stored but not sent or marked sent here.
@@ -97,7 +97,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' Get the Account Recipients for the Account ...
             Dim invoiceRecipients As DAL.Framework.CacheItem = APSV.DataLayer.Contact_InvoiceRecipientList.Get(clientID)
             If Not invoiceRecipients.Success Then
-              Return [Error](invoiceRecipients.ExtendedErrorMessage)
+              Return JobCriticalErrorResult(invoiceRecipients.ExtendedErrorMessage)
             End If
 
             email.AddRecipientData(invoiceRecipients,
@@ -108,31 +108,31 @@ Namespace Global.GALROREN.Common.Jobs
             ' Attach the Invoice file
             Dim sendResult As Structures.JobHelperResult = email.AddAttachment(fileRefID:=uploadFileResult.FileRefID)
             If sendResult.IsCriticalError Then
-              Return [Error](sendResult)
+              Return JobCriticalErrorResult(sendResult)
             End If
 
             ' Send the Email ...
             sendResult = email.Send()
             If sendResult.IsCriticalError Then
-              Return [Error](sendResult)
+              Return JobCriticalErrorResult(sendResult)
             End If
 
             ' Mark the Invoice as Sent ...
             procResult = APSV.DataLayer.ClientInvoice_InvoiceSent.Execute(clientInvoiceID)
             If Not procResult.Success Then
-              Return [Error](procResult)
+              Return JobCriticalErrorResult(procResult)
             End If
 
             ' Might as well update the SalesOrderLineInvoiceStatusID too ...
             procResult = APSV.DataLayer.SalesOrderLine_SalesOrderLineInvoiceStatusID.Execute(clientInvoiceID)
             If Not procResult.Success Then
-              Return [Error](procResult)
+              Return JobCriticalErrorResult(procResult)
             End If
 
             ' Finally, set NB as values in a DB (see SQL ClientInvoiceNominalBreakdown_Refresh) for later export in CSV file ...
             procResult = APSV.DataLayer.ClientInvoiceNominalBreakdown_Refresh.Execute(clientInvoiceID)
             If Not procResult.Success Then
-              Return [Error](procResult)
+              Return JobCriticalErrorResult(procResult)
             End If
 
           End If

@@ -29,9 +29,9 @@ Namespace Global.GALROREN.Common.Jobs
       Dim config As DAL.Framework.CacheItem = APSV.DataLayer.Config.Get
       ' The approval e-mail body is read from config row 0, so exactly one row is required.
       If Not config.Success Then
-        Return [Error](config)
+        Return JobCriticalErrorResult(config)
       ElseIf Not config.IsSingleRow Then
-        Return [Error](config)
+        Return JobCriticalErrorResult(config)
       End If
 
 
@@ -49,7 +49,7 @@ Namespace Global.GALROREN.Common.Jobs
         filterList:=Nothing,
         maxQueryTimeoutSeconds:=9)
       If Not cacheItem.Success Then
-        Return [Error](cacheItem)
+        Return JobCriticalErrorResult(cacheItem)
       End If
 
       ' The first failure ends the whole job. Files uploaded so far, including earlier ones for
@@ -81,7 +81,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' A critical export error stops the job before anything is uploaded for this line
             ' type.
             If result.IsCriticalError Then
-              Return [Error](result)
+              Return JobCriticalErrorResult(result)
             End If
 
             ' 2. Save the File(s) ...
@@ -97,7 +97,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' The reference is saved only after a successful upload, so no row points at a file
             ' that failed to upload.
             If uploadFileResult.IsCriticalError Then
-              Return [Error](uploadFileResult)
+              Return JobCriticalErrorResult(uploadFileResult)
             Else
 
               ' Save Reference in Database ...
@@ -108,7 +108,7 @@ Namespace Global.GALROREN.Common.Jobs
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
-                Return [Error](procResult)
+                Return JobCriticalErrorResult(procResult)
               End If
 
             End If
@@ -119,7 +119,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' 1. Export Data ...
             Dim result As Structures.JobHelperResult = CSVReportHelper.ExportClientInvoiceLine_MonthlyFee(clientInvoiceID)
             If result.IsCriticalError Then
-              Return [Error](result)
+              Return JobCriticalErrorResult(result)
             End If
 
             ' 2. Save the File(s) ...
@@ -131,7 +131,7 @@ Namespace Global.GALROREN.Common.Jobs
             uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
 
             If uploadFileResult.IsCriticalError Then
-              Return [Error](uploadFileResult)
+              Return JobCriticalErrorResult(uploadFileResult)
             Else
 
               ' Save Reference in Database ...
@@ -142,7 +142,7 @@ Namespace Global.GALROREN.Common.Jobs
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
-                Return [Error](procResult)
+                Return JobCriticalErrorResult(procResult)
               End If
 
             End If
@@ -153,7 +153,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' 1. Export Data ...
             Dim result As Structures.JobHelperResult = CSVReportHelper.ExportClientInvoiceLine_TonneDestroyed(clientInvoiceID)
             If result.IsCriticalError Then
-              Return [Error](result)
+              Return JobCriticalErrorResult(result)
             End If
 
             ' 2. Save the File(s) ...
@@ -165,7 +165,7 @@ Namespace Global.GALROREN.Common.Jobs
             uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
 
             If uploadFileResult.IsCriticalError Then
-              Return [Error](uploadFileResult)
+              Return JobCriticalErrorResult(uploadFileResult)
             Else
 
               ' Save Reference in Database ...
@@ -176,7 +176,7 @@ Namespace Global.GALROREN.Common.Jobs
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
-                Return [Error](procResult)
+                Return JobCriticalErrorResult(procResult)
               End If
 
             End If
@@ -187,7 +187,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' 1. Export Data ...
             Dim result As Structures.JobHelperResult = CSVReportHelper.ExportClientInvoiceLine_CostPlusTransport(clientInvoiceID)
             If result.IsCriticalError Then
-              Return [Error](result)
+              Return JobCriticalErrorResult(result)
             End If
 
             ' 2. Save the File(s) ...
@@ -199,7 +199,7 @@ Namespace Global.GALROREN.Common.Jobs
             uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
 
             If uploadFileResult.IsCriticalError Then
-              Return [Error](uploadFileResult)
+              Return JobCriticalErrorResult(uploadFileResult)
             Else
 
               ' Save Reference in Database ...
@@ -210,7 +210,7 @@ Namespace Global.GALROREN.Common.Jobs
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
-                Return [Error](procResult)
+                Return JobCriticalErrorResult(procResult)
               End If
 
             End If
@@ -221,7 +221,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' 1. Export Data ...
             Dim result As Structures.JobHelperResult = CSVReportHelper.ExportClientInvoiceLine_AssetStorage(clientInvoiceID)
             If result.IsCriticalError Then
-              Return [Error](result)
+              Return JobCriticalErrorResult(result)
             End If
 
             ' 2. Save the File(s) ...
@@ -233,7 +233,7 @@ Namespace Global.GALROREN.Common.Jobs
             uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
 
             If uploadFileResult.IsCriticalError Then
-              Return [Error](uploadFileResult)
+              Return JobCriticalErrorResult(uploadFileResult)
             Else
 
               ' Save Reference in Database ...
@@ -244,7 +244,7 @@ Namespace Global.GALROREN.Common.Jobs
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
-                Return [Error](procResult)
+                Return JobCriticalErrorResult(procResult)
               End If
 
             End If
@@ -255,7 +255,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' 1. Export Data ...
             Dim result As Structures.JobHelperResult = CSVReportHelper.ExportClientInvoiceLine_PalletStorage(clientInvoiceID)
             If result.IsCriticalError Then
-              Return [Error](result)
+              Return JobCriticalErrorResult(result)
             End If
 
             ' 2. Save the File(s) ...
@@ -267,7 +267,7 @@ Namespace Global.GALROREN.Common.Jobs
             uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
 
             If uploadFileResult.IsCriticalError Then
-              Return [Error](uploadFileResult)
+              Return JobCriticalErrorResult(uploadFileResult)
             Else
 
               ' Save Reference in Database ...
@@ -278,7 +278,7 @@ Namespace Global.GALROREN.Common.Jobs
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
               If Not procResult.Success Then
-                Return [Error](procResult)
+                Return JobCriticalErrorResult(procResult)
               End If
 
             End If
@@ -302,14 +302,14 @@ Namespace Global.GALROREN.Common.Jobs
         ' uploaded.
         If Not report.SaveAsPDF(fullpath:=invoiceFilePath) Then
           ' Error ...
-          Return [Error](report.ErrorMessage)
+          Return JobCriticalErrorResult(report.ErrorMessage)
         End If
 
         ' Upload the PDF file ...
         uploadInvoiceResult = FileUploadHelper.UploadFile(invoiceFilePath, 16, clientID, invoiceFilename, invoiceFileExt, True)
 
         If uploadInvoiceResult.IsCriticalError Then
-          Return [Error](uploadInvoiceResult)
+          Return JobCriticalErrorResult(uploadInvoiceResult)
         Else
           ' This one reference is used for both the database link and the e-mail attachment.
           Dim fileRefID As Integer? = uploadInvoiceResult.FileRefID
@@ -322,7 +322,7 @@ Namespace Global.GALROREN.Common.Jobs
                                                                                              isCSVFile:=False,
                                                                                              isAttachment:=True)
           If Not procResult.Success Then
-            Return [Error](procResult)
+            Return JobCriticalErrorResult(procResult)
           End If
 
           If isEmailInvoice Then
@@ -340,7 +340,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' Get the Account Recipients for the Account ...
             Dim accountContacts As DAL.Framework.CacheItem = APSV.DataLayer.Contact_StatementApprovalContactList.Get(clientID)
             If Not accountContacts.Success Then
-              Return [Error](accountContacts.ExtendedErrorMessage)
+              Return JobCriticalErrorResult(accountContacts.ExtendedErrorMessage)
             End If
 
             email.AddRecipientData(accountContacts,
@@ -353,7 +353,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' Only the PDF reference is attached. The CSV uploads above are not passed to the
             ' e-mail.
             If invoiceResult.IsCriticalError Then
-              Return [Error](invoiceResult)
+              Return JobCriticalErrorResult(invoiceResult)
             End If
 
             ' Send the Email ...
@@ -361,7 +361,7 @@ Namespace Global.GALROREN.Common.Jobs
             ' Unlike ClientInvoiceEmailer, no sent mark or status update follows a successful
             ' send.
             If invoiceResult.IsCriticalError Then
-              Return [Error](invoiceResult)
+              Return JobCriticalErrorResult(invoiceResult)
             End If
 
           End If

@@ -31,7 +31,7 @@ Public Class ClientInvoiceLine_CalcAssetStorageRefresh
 
         ' On failure the job stops here; no information from the result is logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -5,7 +5,7 @@ Namespace Global.GALROREN.Common.Jobs
 Public Class ClientInvoiceLine_CalcAssetStorageWeekRefresh
 	Inherits BaseJob
 
-    Public Sub New(jobExecution As JobExecution)
+    Public Sub New(jobExecution As Models.JobExecution)
 
         MyBase.New(jobExecution)
 
@@ -22,7 +22,7 @@ Public Class ClientInvoiceLine_CalcAssetStorageWeekRefresh
 		Dim result = APSV.DataLayer.ClientInvoiceLine_CalcAssetStorageWeekRefresh.Execute()
 
 		If Not result.Success Then
-			Return [Error](result)
+			Return JobCriticalErrorResult(result)
 		End If
 
 		If result.HasInformation Then

@@ -57,7 +57,7 @@ Public Class ClientInvoiceLine_ClientPriceRefresh
         Dim statusMessage As ProcResult = GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceLine_ClientPriceRefresh.Execute(ClientInvoiceID, IsPriceRefreshReq, IsOvernight, 1800)
 
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -30,7 +30,7 @@ Public Class ClientInvoiceLine_Refresh
 
         ' A failed call returns its failure result at once, so no information from it is logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -25,8 +25,8 @@ Namespace Global.GALROREN.Common.Jobs
         Public Overrides Function Execute() As GALROREN.Common.Jobs.Models.JobExecutionResult
 
             ' Get the ClientInvoices that have an Email Helper Result ID of Statement Approval Final Limit Exceeded and haven't got a ClientInvoiceEmail raised for that Email Helper Result ID
-            Dim ClientInvoices As CacheItem = DataLayer.ClientInvoice_List.Get(Status:=6)
-            If Not ClientInvoices.Success Then Return Me.HandleError(ClientInvoices)
+            Dim ClientInvoices As CacheItem = DataLayer.ClientInvoice_List.Get(FilterInvoiceStatusID:=6)
+            If Not ClientInvoices.Success Then Return JobCriticalErrorResult(ClientInvoices)
 
             ' Loop through each ClientInvoice and deal with each one
             For Each InvoiceRow As System.Data.DataRow In ClientInvoices.Data.Rows
@@ -52,10 +52,10 @@ Namespace Global.GALROREN.Common.Jobs
                 End If
 
                 ' Record the fact that we've sent an Email
-                Dim InsertResult As ProcResult = DataLayer.ClientInvoiceEmail.Save(ClientInvoiceEmailHelperResultID:=2, ClientInvoiceID:=ClientInvoiceID)
+                Dim InsertResult As ProcResult = DataLayer.ClientInvoiceEmail.Save(ClientInvoiceEmailID:=Nothing, ClientInvoiceEmailTypeID:=2, ClientInvoiceID:=ClientInvoiceID)
                 ' The email has already gone out at this point. If the save fails, the whole job
                 ' ends, and that send plus any later invoices are left unrecorded.
-                If Not InsertResult.Success Then Return Me.HandleError(InsertResult)
+                If Not InsertResult.Success Then Return JobCriticalErrorResult(InsertResult)
 
             Next
 
@@ -83,7 +83,7 @@ Namespace Global.GALROREN.Common.Jobs
 
             ' Create the Email to be sent
             Dim Email As New EmailHelper(13, Nothing) With {
-                .Subject = String.Format("Statement Approval Final Limit Exceeded - {0} - {1:dd MMMM yyyy}", invoiceRef, SysDate),
+                .Subject = String.Format("Statement Approval Final Limit Exceeded - {0} - {1:dd MMMM yyyy}", invoiceRef, APSV.SysDate),
                 .Body = Config.Data.Rows(0).Field(Of String)(DAL.Silos.Config.Fields.CLIENTINVOICEAPPROVALEXCEEDEDEMAILTEXT)
             }
 

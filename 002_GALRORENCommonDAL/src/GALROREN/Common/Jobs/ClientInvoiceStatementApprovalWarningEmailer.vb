@@ -26,8 +26,8 @@ Namespace Global.GALROREN.Common.Jobs
         Public Overrides Function Execute() As GALROREN.Common.Jobs.Models.JobExecutionResult
 
             ' Get the ClientInvoices that have an Email Helper Result ID of Statement Approval Warning and haven't got a ClientInvoiceEmail raised for that Email Helper Result ID
-            Dim ClientInvoices As CacheItem = DataLayer.ClientInvoice_List.Get(Status:=5)
-            If Not ClientInvoices.Success Then Return Me.HandleError(ClientInvoices)
+            Dim ClientInvoices As CacheItem = DataLayer.ClientInvoice_List.Get(FilterInvoiceStatusID:=5)
+            If Not ClientInvoices.Success Then Return JobCriticalErrorResult(ClientInvoices)
 
             ' Loop through each ClientInvoice and deal with each one
             For Each InvoiceRow As System.Data.DataRow In ClientInvoices.Data.Rows
@@ -53,10 +53,10 @@ Namespace Global.GALROREN.Common.Jobs
                 End If
 
                 ' Record the fact that we've sent an Email
-                Dim InsertResult As ProcResult = DataLayer.ClientInvoiceEmail.Save(ClientInvoiceEmailHelperResultID:=1, ClientInvoiceID:=ClientInvoiceID)
+                Dim InsertResult As ProcResult = DataLayer.ClientInvoiceEmail.Save(ClientInvoiceEmailID:=Nothing, ClientInvoiceEmailTypeID:=1, ClientInvoiceID:=ClientInvoiceID)
                 ' The email has already been sent. A failed save ends the job, leaving this send
                 ' and all remaining invoices unrecorded.
-                If Not InsertResult.Success Then Return Me.HandleError(InsertResult)
+                If Not InsertResult.Success Then Return JobCriticalErrorResult(InsertResult)
 
             Next
 
@@ -84,7 +84,7 @@ Namespace Global.GALROREN.Common.Jobs
 
             ' Create the Email to be sent
             Dim Email As New EmailHelper(13, Nothing) With {
-                .Subject = String.Format("Statement Approval Warning - {0} - {1:dd MMMM yyyy}", invoiceRef, SysDate),
+                .Subject = String.Format("Statement Approval Warning - {0} - {1:dd MMMM yyyy}", invoiceRef, APSV.SysDate),
                 .Body = Config.Data.Rows(0).Field(Of String)(DAL.Silos.Config.Fields.CLIENTINVOICEAPPROVALWARNINGEMAILTEXT)
             }
 

@@ -63,7 +63,7 @@ Public Class ClientInvoice_CalcTotals
         Dim statusMessage As ProcResult = GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_CalcTotals.Execute(ClientInvoiceID, IsUpdated, IsOvernight, WebUID, Nothing, 1800)
 
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -30,7 +30,7 @@ Public Class ClientInvoice_Refresh
 
         ' Failure short-circuits the job, skipping the information logging below.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

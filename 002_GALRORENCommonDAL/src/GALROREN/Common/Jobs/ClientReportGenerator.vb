@@ -29,11 +29,11 @@ Namespace Global.GALROREN.Common.Jobs
             ' This runs before the pending list is read, so the list reflects the refreshed
             ' records. A failure ends the job before any report is built.
             Dim RefreshResult As ProcResult = DataLayer.ReportFile_Refresh.Execute()
-            If Not RefreshResult.Success Then Return Me.HandleError(RefreshResult)
+            If Not RefreshResult.Success Then Return JobCriticalErrorResult(RefreshResult)
 
             ' Get the ReportFiles that hadn't already icnidcated that reprot generation was pending
             Dim ReportFiles As CacheItem = DataLayer.ReportFile_Pending.Get()
-            If Not ReportFiles.Success Then Return Me.HandleError(ReportFiles)
+            If Not ReportFiles.Success Then Return JobCriticalErrorResult(ReportFiles)
 
             ' Log that we're generating reports
             If ReportFiles.Data.Rows.Count > 0 Then Me.AddInfo("Generating Reports ...", True)
@@ -145,12 +145,12 @@ Namespace Global.GALROREN.Common.Jobs
                 If CSV Is Nothing Then
 
                     ' Report type that was not catered for above
-                    Return Me.HandleError(String.Format("Invalid ReportTypeID: {0}", ReportTypeID))
+                    Return JobCriticalErrorResult(String.Format("Invalid ReportTypeID: {0}", ReportTypeID))
 
                 ElseIf CSV.IsCriticalError Then
 
                     ' There's been an error generating the ReportCSV
-                    Return Me.HandleError(CSV.CriticalErrorMessage)
+                    Return JobCriticalErrorResult(CSV.CriticalErrorMessage)
 
                 Else
 
@@ -164,7 +164,7 @@ Namespace Global.GALROREN.Common.Jobs
                         ' Nothing in Information means the report has no data. The record is
                         ' marked inactive instead of being uploaded, and a failed update ends the
                         ' job.
-                        If Not IsActiveUpdate.Success Then Return Me.HandleError(IsActiveUpdate)
+                        If Not IsActiveUpdate.Success Then Return JobCriticalErrorResult(IsActiveUpdate)
                         ' Continue For also skips the cache flush at the end of the loop for this
                         ' row.
                         Continue For
@@ -173,13 +173,13 @@ Namespace Global.GALROREN.Common.Jobs
                         UploadResult = FileUploadHelper.UploadFile(ReportCSV, 2, ClientID, DocumentName, CreateReportFile:=True) ' Removed the .xlsx extension, now just a CSV
                         ' The CSV text is uploaded under DocumentName with no file extension. An
                         ' upload failure ends the job, and every later report stays pending.
-                        If UploadResult.IsCriticalError Then Return Me.HandleError(String.Format("{0} uploading the file:{1}{1}* {2}", "An error occurred while", vbNewLine, UploadResult.CriticalErrorMessage))
+                        If UploadResult.IsCriticalError Then Return JobCriticalErrorResult(String.Format("{0} uploading the file:{1}{1}* {2}", "An error occurred while", vbNewLine, UploadResult.CriticalErrorMessage))
 
                         ' Store the reference
                         Dim AddResult As ProcResult = DataLayer.ReportFile_FileRefID.Save(UploadResult.FileRefID, ReportFileID)
                         ' If this save fails, the file has been uploaded but is not linked to its
                         ' ReportFile, and the job ends.
-                        If Not AddResult.Success Then Return Me.HandleError(AddResult)
+                        If Not AddResult.Success Then Return JobCriticalErrorResult(AddResult)
                     End If
                 End If
 

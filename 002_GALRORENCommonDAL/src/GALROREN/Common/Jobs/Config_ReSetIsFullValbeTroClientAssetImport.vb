@@ -32,7 +32,7 @@ Public Class Config_ReSetIsFullValbeTroClientAssetImport
         ' Failure is returned straight away. Information is logged only from a successful result,
         ' never from a failed one.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -30,7 +30,7 @@ Public Class Config_SetIsFullValbeTroClientAssetImport
 
         ' A failed call returns immediately, so its information is never added to the log.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

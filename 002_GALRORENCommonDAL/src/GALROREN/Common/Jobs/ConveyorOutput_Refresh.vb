@@ -31,7 +31,7 @@ Public Class ConveyorOutput_Refresh
         ' Returns on failure before the information check, so only successful calls log
         ' information.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -31,7 +31,7 @@ Public Class DBUser_DeleteIsNotVerified
 
         ' Failure ends the job here without logging the result's information.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

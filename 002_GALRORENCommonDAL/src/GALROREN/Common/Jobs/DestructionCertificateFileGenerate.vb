@@ -27,8 +27,8 @@ Namespace Global.GALROREN.Common.Jobs
             AddInfo("Generating Destruction Certificate Files ...", True)
 
             'We only want non-voided & completed Destruction Certificate Files
-            Dim Certificates As CacheItem = DataLayer.DestructionCertificate_List.Get(Status:=2)
-            If Not Certificates.Success Then Return Me.HandleError(Certificates)
+            Dim Certificates As CacheItem = DataLayer.DestructionCertificate_List.Get(DestructionCertificateStatusID:=2)
+            If Not Certificates.Success Then Return JobCriticalErrorResult(Certificates)
 
             For Each CertificateRow As DataRow In Certificates.Data.Rows
 
@@ -46,11 +46,11 @@ Namespace Global.GALROREN.Common.Jobs
 
                 ' A failed render ends the whole job. Certificates already processed keep their
                 ' saved references.
-                If Not LabelReportHelper.SaveAsPDF(FilePath:=LabelPathAndFilename) Then Return Me.HandleError(LabelReportHelper.ErrorMessage)
+                If Not LabelReportHelper.SaveAsPDF(fileFullName:=LabelPathAndFilename) Then Return JobCriticalErrorResult(LabelReportHelper.ErrorMessage)
 
                 'Upload The Destruction Certificate
                 Dim FuhResult As FileUploadHelperResult = FileUploadHelper.UploadFile(LabelPathAndFilename, 3, ClientID, LabelFileName, LabelExtension, True)
-                If FuhResult.IsCriticalError Then Return Me.HandleError(FuhResult)
+                If FuhResult.IsCriticalError Then Return JobCriticalErrorResult(FuhResult)
 
                 ' The certificate's file ID is kept here because FuhResult is overwritten by the
                 ' second upload.
@@ -62,18 +62,18 @@ Namespace Global.GALROREN.Common.Jobs
                 Dim AssetsDestroyedExtension As String = ".pdf"
                 Dim AssetsDestroyedPathAndFilename As String = String.Concat(System.IO.Path.GetTempPath, AssetsDestroyedFileName, AssetsDestroyedExtension)
 
-                If Not AssetsDestroyedReportHelper.SaveAsPDF(FilePath:=AssetsDestroyedPathAndFilename) Then Return Me.HandleError(AssetsDestroyedReportHelper.ErrorMessage)
+                If Not AssetsDestroyedReportHelper.SaveAsPDF(fileFullName:=AssetsDestroyedPathAndFilename) Then Return JobCriticalErrorResult(AssetsDestroyedReportHelper.ErrorMessage)
 
                 'Upload The Assets Destroyed Report
                 FuhResult = FileUploadHelper.UploadFile(AssetsDestroyedPathAndFilename, 3, ClientID, AssetsDestroyedFileName, AssetsDestroyedExtension, True)
-                If FuhResult.IsCriticalError Then Return Me.HandleError(FuhResult)
+                If FuhResult.IsCriticalError Then Return JobCriticalErrorResult(FuhResult)
 
                 Dim AssetsDestroyedFileID As Integer? = FuhResult.FileRefID
 
                 ' Both IDs are saved in a single call, only after both uploads succeed. An earlier
                 ' failure can leave the certificate PDF uploaded with no reference saved.
                 Dim result As ProcResult = DataLayer.DestructionCertificate_FileRef.Save(AssetsDestroyedFileID, CertificateFileID, CertificateID)
-                If Not result.Success Then Return Me.HandleError(result)
+                If Not result.Success Then Return JobCriticalErrorResult(result)
 
             Next
 

@@ -31,7 +31,7 @@ Public Class DestructionCertificate_Generate
 
         ' A failed call returns at once; its information text is not logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -30,7 +30,7 @@ Public Class ErrorLog_Overnight
 
         ' On failure the job returns immediately and logs none of the result's information.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

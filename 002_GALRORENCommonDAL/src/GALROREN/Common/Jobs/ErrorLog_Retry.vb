@@ -31,7 +31,7 @@ Public Class ErrorLog_Retry
         ' Failure is returned before the information check, so only a successful call's
         ' information reaches the log.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

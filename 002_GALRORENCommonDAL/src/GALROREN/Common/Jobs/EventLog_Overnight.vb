@@ -30,7 +30,7 @@ Public Class EventLog_Overnight
 
         ' A failed call ends the job here, so its information is never logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -18,7 +18,7 @@ Namespace Global.GALROREN.Common.Jobs
 
 #Region " Constructors "
 
-    Public Sub New(ByVal jobExecution As GALROREN.Common.Helpers.JobsHelper.Models.JobExecution)
+    Public Sub New(ByVal jobExecution As Models.JobExecution)
       MyBase.New(jobExecution)
     End Sub
 
@@ -37,7 +37,7 @@ Namespace Global.GALROREN.Common.Jobs
       Dim consignmentClientSummaryCache As CacheItem = DataLayer.SalesOrderLine_ForeignAssetPendingSummaryList.Get(consignmentClientFilter, True, True)
       ' If the client summary cannot be read, nothing is emailed and nothing is marked.
       If Not consignmentClientSummaryCache.Success Then
-        Return Me.JobCompletionResult(consignmentClientSummaryCache)
+        Return Me.JobCriticalErrorResult(consignmentClientSummaryCache)
       End If
 
       For Each consignmentClientSummaryDataRow As DataRow In consignmentClientSummaryCache.Data.Rows
@@ -46,16 +46,11 @@ Namespace Global.GALROREN.Common.Jobs
         Dim consignmentClientID As Integer = consignmentClientSummaryDataRow.Field(Of Integer)(Silos.SalesOrderLine_ForeignAssetPendingSummaryList.Fields.CONSIGNMENTCLIENTID)
         Dim consignmentClientName As String = consignmentClientSummaryDataRow.Field(Of String)(Silos.SalesOrderLine_ForeignAssetPendingSummaryList.Fields.CONSIGNMENTCLIENTNAME)
 
-        Dim foreignAssetCache As CacheItem = DataLayer.SalesOrderLine_ForeignAssetPendingList.Get(
-          pSalesOrderLineID:=Nothing,
-          pProductTypeID:=Nothing,
-          pConsignmentClientID:=consignmentClientID,
-          pConsignmentTypeID:=Nothing,
-          pOriginatorClientID:=Nothing)
+        Dim foreignAssetCache As CacheItem = DataLayer.SalesOrderLine_ForeignAssetPendingList.Get(ConsignmentClientID:=consignmentClientID)
         ' A failed detail read ends the job here, even if earlier clients were already emailed and
         ' marked.
         If Not foreignAssetCache.Success Then
-          Return Me.JobCompletionResult(foreignAssetCache)
+          Return Me.JobCriticalErrorResult(foreignAssetCache)
         End If
         ' A client with no pending lines gets no file and no email, and nothing is marked.
         If Not foreignAssetCache.IsEmpty Then
@@ -84,7 +79,7 @@ Namespace Global.GALROREN.Common.Jobs
 
           ' A failed export ends the job before any email goes out for this client.
           If Not consignmentClientDetailCSVHelper.ExportCSVFile() Then
-            Return Me.JobCompletionResult(String.Format("{0} creating the CSV file:{1}{1}{2}", "An error occurred while", vbNewLine, consignmentClientDetailCSVHelper.ErrorMessage))
+            Return Me.JobCriticalErrorResult(String.Format("{0} creating the CSV file:{1}{1}{2}", "An error occurred while", vbNewLine, consignmentClientDetailCSVHelper.ErrorMessage))
           End If
 
           Dim sendEmailResult As JobHelperResult = SendEmail(consignmentClientID, consignmentClientName, consignmentClientDetailCSVHelper.FileFullName)
@@ -99,7 +94,7 @@ Namespace Global.GALROREN.Common.Jobs
             For Each foreignAssetRow As DataRow In foreignAssetCache.Data.Rows
               Dim emailSentResult As ProcResult = DataLayer.SalesOrderLine_ForeignAssetConsignmentClientEmailSent.Execute(foreignAssetRow.Field(Of Integer)(Silos.SalesOrderLine_ForeignAssetPendingList.Fields.SALESORDERLINEID))
               If Not emailSentResult.Success Then
-                Return Me.JobCompletionResult(emailSentResult)
+                Return Me.JobCriticalErrorResult(emailSentResult)
               End If
             Next
           End If

@@ -18,7 +18,7 @@ Namespace Global.GALROREN.Common.Jobs
 
 #Region " Constructors "
 
-    Public Sub New(ByVal jobExecution As GALROREN.Common.Helpers.JobsHelper.Models.JobExecution)
+    Public Sub New(ByVal jobExecution As Models.JobExecution)
       MyBase.New(jobExecution)
     End Sub
 
@@ -37,7 +37,7 @@ Namespace Global.GALROREN.Common.Jobs
       Dim originatorClientsCache As CacheItem = DataLayer.SalesOrderLine_ForeignAssetConfirmedSummaryList.Get(originatorClientsCriteria, True, True)
       ' If the summary cannot be read, nothing is emailed and nothing is marked.
       If Not originatorClientsCache.Success Then
-        Return Me.JobCompletionResult(originatorClientsCache)
+        Return Me.JobCriticalErrorResult(originatorClientsCache)
       End If
 
       For Each originatorClientRow As DataRow In originatorClientsCache.Data.Rows
@@ -48,18 +48,11 @@ Namespace Global.GALROREN.Common.Jobs
 
         ' Only lines of the Foreign consignment type are listed for this originator client. All
         ' other filters are left as Nothing.
-        Dim foreignAssetCache As CacheItem = DataLayer.SalesOrderLine_ForeignAssetConfirmedList.Get(
-          pSalesOrderLineID:=Nothing,
-          pProductTypeID:=Nothing,
-          pCustomerID:=Nothing,
-          pDeliveryAddressID:=Nothing,
-          pOriginatorClientID:=originatorClientID,
-          pConsignmentClientID:=Nothing,
-          pConsignmentTypeID:=CInt(General.lkpTypeConsignmentType.Foreign))
+        Dim foreignAssetCache As CacheItem = DataLayer.SalesOrderLine_ForeignAssetConfirmedList.Get(OriginatorClientID:=originatorClientID)
         ' A failed detail read ends the job here, even if earlier clients were already emailed and
         ' marked.
         If Not foreignAssetCache.Success Then
-          Return Me.JobCompletionResult(foreignAssetCache)
+          Return Me.JobCriticalErrorResult(foreignAssetCache)
         End If
         ' A client with no matching lines gets no file and no email, and nothing is marked.
         If Not foreignAssetCache.IsEmpty Then
@@ -88,7 +81,7 @@ Namespace Global.GALROREN.Common.Jobs
 
           ' A failed export ends the job before any email goes out for this client.
           If Not originatorClientDetailCSVHelper.ExportCSVFile() Then
-            Return Me.JobCompletionResult(String.Format("{0} creating the CSV file:{1}{1}{2}", "An error occurred while", vbNewLine, originatorClientDetailCSVHelper.ErrorMessage))
+            Return Me.JobCriticalErrorResult(String.Format("{0} creating the CSV file:{1}{1}{2}", "An error occurred while", vbNewLine, originatorClientDetailCSVHelper.ErrorMessage))
           End If
 
           Dim sendEmailResult As JobHelperResult = SendEmail(originatorClientID, originatorClientName, originatorClientDetailCSVHelper.FileFullName)
@@ -103,7 +96,7 @@ Namespace Global.GALROREN.Common.Jobs
             For Each foreignAssetRow As DataRow In foreignAssetCache.Data.Rows
               Dim emailSentResult As ProcResult = DataLayer.SalesOrderLine_ForeignAssetOriginatorClientEmailSent.Execute(foreignAssetRow.Field(Of Integer)(Silos.SalesOrderLine_ForeignAssetConfirmedList.Fields.SALESORDERLINEID))
               If Not emailSentResult.Success Then
-                Return Me.JobCompletionResult(emailSentResult)
+                Return Me.JobCriticalErrorResult(emailSentResult)
               End If
             Next
           End If

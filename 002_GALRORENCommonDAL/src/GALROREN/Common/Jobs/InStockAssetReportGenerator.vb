@@ -14,7 +14,7 @@ Namespace Global.GALROREN.Common.Jobs
 
 #Region " Constructor "
 
-    Public Sub New(ByVal jobExecution As JobsHelper.Models.JobExecution)
+    Public Sub New(ByVal jobExecution As Models.JobExecution)
       MyBase.New(jobExecution)
     End Sub
 
@@ -39,10 +39,10 @@ Namespace Global.GALROREN.Common.Jobs
           Dim errorEmailJobHelperResult As JobHelperResult = SendErrorEmail()
           ' If the alert email itself fails, its error is returned instead of the report error.
           If errorEmailJobHelperResult.IsCriticalError Then
-            Return Me.JobCompletionResult(errorEmailJobHelperResult)
+            Return Me.JobCriticalErrorResult(errorEmailJobHelperResult)
           End If
 
-          Return Me.JobCompletionResult(reportResult.CriticalErrorMessage)
+          Return Me.JobCriticalErrorResult(reportResult.CriticalErrorMessage)
         End If
 
         Dim sftpClient As New SFTPHelper.SFTPHelper(12, False)
@@ -57,10 +57,10 @@ Namespace Global.GALROREN.Common.Jobs
           Me.AddInfo("Sending In Stock Asset Error email ...", True, False)
           Dim errorEmailJobHelperResult As JobHelperResult = SendErrorEmail()
           If errorEmailJobHelperResult.IsCriticalError Then
-            Return Me.JobCompletionResult(errorEmailJobHelperResult)
+            Return Me.JobCriticalErrorResult(errorEmailJobHelperResult)
           End If
 
-          Return Me.JobCompletionResult(uploadResult)
+          Return Me.JobCriticalErrorResult(uploadResult)
         End If
       End If
 

@@ -10,7 +10,7 @@ Namespace Global.GALROREN.Common.Jobs
 	Public Class InvoiceableActivityReportGenerator
 		Inherits BaseJob
 
-		Public Sub New(jobExecution As JobExecution)
+		Public Sub New(jobExecution As Models.JobExecution)
 			MyBase.New(jobExecution)
 		End Sub
 
@@ -34,13 +34,13 @@ Namespace Global.GALROREN.Common.Jobs
 					' error.
 					Dim sendMailResult = SendErrorEmail()
 					If sendMailResult.IsCriticalError Then
-						Return [Error](sendMailResult)
+						Return JobCriticalErrorResult(sendMailResult)
 					End If
 
-					Return [Error](result.CriticalErrorMessage)
+					Return JobCriticalErrorResult(result.CriticalErrorMessage)
 
 				Else
-					Dim sFTPHelper As New Helpers.SFTPHelper.SFTPHelper(SFTPEntryPoints.InvoiceableActivityReportGeneration)
+					Dim sFTPHelper As New Helpers.SFTPHelper.SFTPHelper(DAL.Constants.Enums.RemoteServer.InvoiceReportsSFTP)
 
 					' The remote file takes the local file's name without its directory.
 					Dim copyToSFTPResult As Helpers.SFTPHelper.Models.SFTPHelperResult = sFTPHelper.UploadFile(result.Information, IO.Path.GetFileName(result.Information))
@@ -51,10 +51,10 @@ Namespace Global.GALROREN.Common.Jobs
 
 						Dim sendMailResult = SendErrorEmail()
 						If sendMailResult.IsCriticalError Then
-							Return [Error](sendMailResult)
+							Return JobCriticalErrorResult(sendMailResult)
 						End If
 
-						Return [Error](copyToSFTPResult)
+						Return JobCriticalErrorResult(copyToSFTPResult)
 
 					End If
 				End If

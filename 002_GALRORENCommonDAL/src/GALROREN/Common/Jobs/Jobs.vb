@@ -42,11 +42,11 @@ Namespace Global.GALROREN.Common.Jobs
             Dim jobHelper As New JobHelper(_jobExecution.DBScheduleJobDataRow, _toAppDbService, Nothing, Nothing)
 
             'Download the SQLTimeoutAlertText (a view)
-            Dim cacheItem = APSV.DataLayer.ErrorLog_SQLTimeoutAlertText.Get
-            If Not cacheItem.Success Then Return JobCompletionResult(cacheItem)
+            Dim cacheItem As Framework.CacheItem = APSV.DataLayer.ErrorLog_SQLTimeoutAlertText.Get
+            If Not cacheItem.Success Then Return JobCriticalErrorResult(cacheItem)
             ' No summary row means there is nothing to report, so the job completes without error.
             If cacheItem.IsEmpty Then Return JobCompletionResult()
-            If Not cacheItem.IsSingleRow Then Return JobCompletionResult(cacheItem, SingleRowCheck:=True)
+            If Not cacheItem.IsSingleRow Then Return JobCriticalErrorResult(cacheItem, isSingleRowDataError:=True)
 
             'Extract the values
             Dim timeoutAlertText As String = cacheItem.Data.Rows(0).Field(Of String)(ErrorLog_SQLTimeoutAlertText.Fields.TIMEOUTALERTTEXT)
@@ -59,8 +59,8 @@ Namespace Global.GALROREN.Common.Jobs
 
             'Download the Config values
             cacheItem = APSV.DataLayer.Config.Get()
-            If Not cacheItem.Success Then Return JobCompletionResult(cacheItem.ExtendedErrorMessage)
-            If Not cacheItem.IsSingleRow Then Return JobCompletionResult(cacheItem.SingleRowDataErrorMessage)
+            If Not cacheItem.Success Then Return JobCriticalErrorResult(cacheItem.ExtendedErrorMessage)
+            If Not cacheItem.IsSingleRow Then Return JobCriticalErrorResult(cacheItem.SingleRowDataErrorMessage)
 
             'Extract the values
             azureLevelElevatedDateTime = cacheItem.Data.Rows(0).Field(Of Date?)(Config.Fields.AZURELEVELELEVATEDDATETIME)
@@ -73,14 +73,14 @@ Namespace Global.GALROREN.Common.Jobs
 
                 'Get the config values for the Azure level
                 currentAzureLevel = cacheItem.Data.Rows(0).Field(Of String)(Config.Fields.DEFAULTAZURELEVELNAME)
-                If currentAzureLevel Is Nothing Then Return JobCompletionResult("Default Azure Level has not been specified")
+                If currentAzureLevel Is Nothing Then Return JobCriticalErrorResult("Default Azure Level has not been specified")
 
                 elevatedAzureLevel = cacheItem.Data.Rows(0).Field(Of String)(Config.Fields.ELEVATEDAZURELEVELNAME)
-                If elevatedAzureLevel Is Nothing Then Return JobCompletionResult("Elevated Azure Level has not been specified")
+                If elevatedAzureLevel Is Nothing Then Return JobCriticalErrorResult("Elevated Azure Level has not been specified")
 
                 'Get the current azure level
                 Dim jobHelperResult = jobHelper.GetCurrentAzureLevel()
-                If (jobHelperResult.IsCriticalError) Then Return JobCompletionResult(jobHelperResult)
+                If (jobHelperResult.IsCriticalError) Then Return JobCriticalErrorResult(jobHelperResult)
 
                 ' The database counts as elevated only when the reported level name equals the
                 ' configured elevated name.
@@ -91,7 +91,7 @@ Namespace Global.GALROREN.Common.Jobs
                 ' is sent.
                 If azureLevelElevatedDateTime.HasValue AndAlso Not currentAzureLevelIsElevated Then
                     Dim procResult = _toAppDbService.Config_AzureLevelElevatedDateTime.Execute()
-                    If Not procResult.Success Then Return JobCompletionResult(procResult)
+                    If Not procResult.Success Then Return JobCriticalErrorResult(procResult)
                 End If
 
             End If
@@ -107,7 +107,7 @@ Namespace Global.GALROREN.Common.Jobs
                     ' runs do not request the change again.
                     If isElevate AndAlso Not currentAzureLevelIsElevated Then
 
-                        Dim jobHelperResult = jobHelper.SetAzureLevel(elevatedAzureLevel, AddressOf AddInfo, True, writeToConsole:=True)
+                        Dim jobHelperResult = jobHelper.SetAzureLevel(elevatedAzureLevel, AddressOf AddInfo, True)
 
                         ' A failed level change is logged but does not stop the alert from being
                         ' sent.
@@ -117,8 +117,8 @@ Namespace Global.GALROREN.Common.Jobs
 
                         'Since we've just elevated the level, download the config row again
                         cacheItem = APSV.DataLayer.Config.Get()
-                        If Not cacheItem.Success Then Return JobCompletionResult(cacheItem.ExtendedErrorMessage)
-                        If Not cacheItem.IsSingleRow Then Return JobCompletionResult(cacheItem.SingleRowDataErrorMessage)
+                        If Not cacheItem.Success Then Return JobCriticalErrorResult(cacheItem.ExtendedErrorMessage)
+                        If Not cacheItem.IsSingleRow Then Return JobCriticalErrorResult(cacheItem.SingleRowDataErrorMessage)
 
                         'Extract the value
                         azureLevelElevatedDateTime = cacheItem.Data.Rows(0).Field(Of Date?)(Config.Fields.AZURELEVELELEVATEDDATETIME)
@@ -139,14 +139,14 @@ Namespace Global.GALROREN.Common.Jobs
                 ' attempted.
                 Dim postSendHelperResult = SendEmail()
 
-                If postSendHelperResult.IsCriticalError Then Return JobCompletionResult(postSendHelperResult)
+                If postSendHelperResult.IsCriticalError Then Return JobCriticalErrorResult(postSendHelperResult)
 
                 ' The SMS copy is sent only when an SMS address is configured.
                 If Not _smsAlertEmailAddress Is Nothing Then
 
                     postSendHelperResult = SendSMSEmail()
 
-                    If postSendHelperResult.IsCriticalError Then Return JobCompletionResult(postSendHelperResult)
+                    If postSendHelperResult.IsCriticalError Then Return JobCriticalErrorResult(postSendHelperResult)
 
                 End If
 
@@ -226,16 +226,16 @@ Namespace Global.GALROREN.Common.Jobs
         Public Overrides Function Execute() As JobExecutionResult
 
             'Download the Config values
-            Dim cacheItem = APSV.DataLayer.Config.Get()
-            If Not cacheItem.Success Then Return JobCompletionResult(cacheItem)
+            Dim cacheItem As Framework.CacheItem = APSV.DataLayer.Config.Get()
+            If Not cacheItem.Success Then Return JobCriticalErrorResult(cacheItem)
 
             'Extract the value
             Dim isCurrentlyOffline As Boolean = cacheItem.Data.Rows(0).Field(Of Boolean)(Config.Fields.ISWEBSITEOFFLINE)
 
             cacheItem = APSV.DataLayer.WebsiteAction.Get()
-            If Not cacheItem.Success Then Return JobCompletionResult(cacheItem)
+            If Not cacheItem.Success Then Return JobCriticalErrorResult(cacheItem)
             ' No recorded actions means there is nothing to notify, and that counts as success.
-            If cacheItem.IsEmpty Then Return JobCompletionResult(cacheItem, AllowEmptyResult:=True)
+            If cacheItem.IsEmpty Then Return JobCompletionResult
 
             Dim dataRowFromString As String = String.Empty
             Dim dataRowToString As String = String.Empty
@@ -283,7 +283,7 @@ Namespace Global.GALROREN.Common.Jobs
                 'The email action succeeded so we need to update the WebsiteOfflineOnlineActionNotified flag in the config table
                 Dim action = APSV.DataLayer.Config_IsWebsiteActionNotification
                 Dim procResult = action.Execute()
-                If Not procResult.Success Then Return JobCompletionResult(procResult)
+                If Not procResult.Success Then Return JobCriticalErrorResult(procResult)
             End If
 
             Return JobCompletionResult()

@@ -31,7 +31,7 @@ Public Class LoginSession_Overnight
         ' On failure the method returns at once; information is logged only after a successful
         ' call.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -31,7 +31,7 @@ Public Class RefreshIndexes
 
         ' A failed call returns at once and its information is not logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -26,7 +26,7 @@ Namespace Global.GALROREN.Common.Jobs
       ' This one DataTable feeds both the attachment and the stamping loop, so the lines marked
       ' sent are exactly the lines in the file.
       Dim cacheItem As CacheItem = DataLayer.SalesOrderLine_RepatAllOwnerEmailList.Get()
-      If Not cacheItem.Success Then Return CacheFailed(cacheItem)
+      If Not cacheItem.Success Then Return JobCriticalErrorResult(cacheItem)
 
       'create the csv file
       Dim exportFileName As String = $"Asset Repatriation (Industry List) - {APSV.SysDate:dd MMMM yyyy}.csv"
@@ -96,21 +96,21 @@ Namespace Global.GALROREN.Common.Jobs
       End With
       Dim csvFileExportHelper As New CSVExportHelper(exportModel)
       ' A CSV failure stops the job before any email is sent or any line is marked.
-      If Not csvFileExportHelper.ExportCSVFile Then Return AddErrorAndStop($"{"An error occurred while"} creating the CSV file:{vbNewLine}{vbNewLine}{csvFileExportHelper.ErrorMessage}")
+      If Not csvFileExportHelper.ExportCSVFile Then Return JobCriticalErrorResult($"{"An error occurred while"} creating the CSV file:{vbNewLine}{vbNewLine}{csvFileExportHelper.ErrorMessage}")
 
       'send the email
       Dim jobHelperResult As JobHelperResult = SendEmail(csvFileExportHelper.FileFullName)
 
       ' Stamping happens only after the send succeeds. If recipients, config or the send fail, no
       ' line is marked sent.
-      If jobHelperResult.IsCriticalError Then Return AddErrorAndStop(jobHelperResult)
+      If jobHelperResult.IsCriticalError Then Return JobCriticalErrorResult(jobHelperResult)
 
       'cycle through records and stamp
       For Each dataRow As DataRow In cacheItem.Data.Rows
         ' A stamp failure returns at once. Lines earlier in the loop stay marked and later ones do
         ' not, even though the email has already gone.
         Dim procResult As ProcResult = DataLayer.SalesOrderLine_RepatAllOwnerEmailSent.Execute(dataRow.Field(Of Integer)(SalesOrderLine_RepatAllOwnerEmailList.Fields.SALESORDERLINEID))
-        If Not procResult.Success Then Return CacheFailed(procResult)
+        If Not procResult.Success Then Return JobCriticalErrorResult(procResult)
       Next
 
       Return JobCompletionResult

@@ -28,7 +28,7 @@ Namespace Global.GALROREN.Common.Jobs
 
       Dim cacheItem As CacheItem = DataLayer.SalesOrderLine_RepatSummaryList.Get(parameterCompositeOwnerClientID, True, True)
 
-      If Not cacheItem.Success Then Return CacheFailed(cacheItem)
+      If Not cacheItem.Success Then Return JobCriticalErrorResult(cacheItem)
 
       For Each dr As DataRow In cacheItem.Data.Rows
         AddInfo($"Emailing {dr.Field(Of String)(SalesOrderLine_RepatSummaryList.Fields.COMPOSITEOWNERCLIENTNAME)} ...")
@@ -52,7 +52,7 @@ Namespace Global.GALROREN.Common.Jobs
           Nothing
         )
         ' A failed detail fetch ends the whole job, so owners after this one are not emailed.
-        If Not cacheItem2.Success Then Return CacheFailed(cacheItem2)
+        If Not cacheItem2.Success Then Return JobCriticalErrorResult(cacheItem2)
 
         ' An owner whose detail list is empty gets no file, no email and no stamping.
         If Not cacheItem2.IsEmpty Then
@@ -81,7 +81,7 @@ Namespace Global.GALROREN.Common.Jobs
           End With
           Dim csvFileExportHelper As New CSVExportHelper(exportModel)
           ' A CSV failure also ends the whole job, not just this owner.
-          If Not csvFileExportHelper.ExportCSVFile Then Return AddErrorAndStop($"{"An error occurred while"} creating the CSV file:{vbNewLine}{vbNewLine}{csvFileExportHelper.ErrorMessage}")
+          If Not csvFileExportHelper.ExportCSVFile Then Return JobCriticalErrorResult($"{"An error occurred while"} creating the CSV file:{vbNewLine}{vbNewLine}{csvFileExportHelper.ErrorMessage}")
 
           'send the email
           Dim jobHelperResult As JobHelperResult
@@ -100,7 +100,7 @@ Namespace Global.GALROREN.Common.Jobs
             Dim procResult As ProcResult = DataLayer.SalesOrderLine_RepatSuggestedOwnerEmailSent.Execute(dataRow.Field(Of Integer)(SalesOrderLine_RepatList.Fields.SALESORDERLINEID))
             ' A stamp failure returns at once. Owners already handled stay stamped, and the
             ' remaining owners are not emailed.
-            If Not procResult.Success Then Return CacheFailed(procResult)
+            If Not procResult.Success Then Return JobCriticalErrorResult(procResult)
           Next
 
         End If

@@ -27,10 +27,10 @@ Namespace Global.GALROREN.Common.Jobs
       ' even when the list also failed.
       listCacheItem = DataLayer.SalesOrderLine_Validate.Get
       configCacheItem = DataLayer.Config.Get
-      If Not configCacheItem.Success Then Return AddErrorAndStop(configCacheItem)
+      If Not configCacheItem.Success Then Return JobCriticalErrorResult(configCacheItem)
       ' Exactly one config row is required, because the email address is read from Rows(0).
-      If Not configCacheItem.IsSingleRow Then Return AddErrorAndStop(configCacheItem)
-      If Not listCacheItem.Success Then Return AddErrorAndStop(listCacheItem)
+      If Not configCacheItem.IsSingleRow Then Return JobCriticalErrorResult(configCacheItem)
+      If Not listCacheItem.Success Then Return JobCriticalErrorResult(listCacheItem)
 
 
       stringBuilder = New System.Text.StringBuilder
@@ -64,7 +64,7 @@ Namespace Global.GALROREN.Common.Jobs
             jobHelperResult = emailHelper.Send()
             ' An email failure stops the job after the warning and the list have already been
             ' logged.
-            If jobHelperResult.IsCriticalError Then Return AddErrorAndStop(jobHelperResult)
+            If jobHelperResult.IsCriticalError Then Return JobCriticalErrorResult(jobHelperResult)
           End If
         End If
       Else

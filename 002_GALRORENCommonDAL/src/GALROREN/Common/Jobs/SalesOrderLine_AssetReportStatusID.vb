@@ -30,7 +30,7 @@ Public Class SalesOrderLine_AssetReportStatusID
 
         ' Failure ends the job here; only a successful call's information is logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

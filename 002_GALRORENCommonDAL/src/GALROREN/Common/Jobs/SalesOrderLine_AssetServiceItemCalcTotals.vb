@@ -52,7 +52,7 @@ Public Class SalesOrderLine_AssetServiceItemCalcTotals
         Dim statusMessage As ProcResult = GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_AssetServiceItemCalcTotals.Execute(IsOvernight, SalesOrderLineID, 5400)
 
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

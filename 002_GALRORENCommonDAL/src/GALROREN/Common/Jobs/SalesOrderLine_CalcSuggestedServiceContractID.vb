@@ -41,7 +41,7 @@ Public Class SalesOrderLine_CalcSuggestedServiceContractID
         Dim statusMessage As ProcResult = GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_CalcSuggestedServiceContractID.Execute(ClientID, 60)
 
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

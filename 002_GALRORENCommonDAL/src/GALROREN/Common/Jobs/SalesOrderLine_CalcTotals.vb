@@ -74,7 +74,7 @@ Public Class SalesOrderLine_CalcTotals
 
         ' On failure the method returns at once and logs none of the returned information.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

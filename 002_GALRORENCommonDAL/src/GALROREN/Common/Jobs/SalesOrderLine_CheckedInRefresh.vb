@@ -30,7 +30,7 @@ Public Class SalesOrderLine_CheckedInRefresh
 
         ' A failed result returns immediately, so its information text never reaches the log.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -31,7 +31,7 @@ Public Class SalesOrderLine_OperativeProcessingCalc
         ' Failure is returned before the information check, so information from a failed call is
         ' not logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -30,7 +30,7 @@ Public Class SalesOrderLine_OperativeProcessingRefresh
 
         ' On failure the job returns at once and none of the result's information is logged.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

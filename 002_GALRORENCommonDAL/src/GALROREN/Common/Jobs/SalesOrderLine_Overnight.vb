@@ -30,7 +30,7 @@ Public Class SalesOrderLine_Overnight
 
         ' A failed call ends the job here without logging its information.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

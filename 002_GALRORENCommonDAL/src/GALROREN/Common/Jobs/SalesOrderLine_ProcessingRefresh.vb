@@ -30,7 +30,7 @@ Public Class SalesOrderLine_ProcessingRefresh
 
         ' Failure returns immediately; information is logged only after a successful call.
         If Not statusMessage.Success Then
-            Return FailureStateMachineResult(statusMessage, Nothing)
+            Return JobCriticalErrorResult(statusMessage, Nothing)
         End If
 
         If statusMessage.HasInformation Then

@@ -20,7 +20,7 @@ Namespace Global.GALROREN.Common.Jobs
       Dim cacheItem As CacheItem
 
       cacheItem = DataLayer.StockLocation_Validate.Get
-      If Not cacheItem.Success Then Return AddErrorAndStop(cacheItem)
+      If Not cacheItem.Success Then Return JobCriticalErrorResult(cacheItem)
 
       Dim stringBuilder As New System.Text.StringBuilder
 

@@ -74,7 +74,7 @@ Namespace Global.GALROREN.Common.Reports
       ' A result with zero or several rows counts as a parameter error. This guarantees that
       ' Rows(0) below exists.
       If Not fileRefCacheItem.IsSingleRow Then
-        Throw New CacheItemException(fileRefCacheItem, isParameterError:=True)
+        Throw New CacheItemException(fileRefCacheItem, isSingleRowDataError:=True)
       End If
       Dim blobStorageHelper As BlobStorageHelper =
             New BlobStorageHelper(5)

@@ -790,10 +790,10 @@ Namespace Global.GALROREN.Main.Menu
         ''' </summary>
         Private Shared Function IsMenuItemVisible(securityGroup As String, Optional accessDeniedAppInstances As IEnumerable(Of Enums.DBAppInstance) = Nothing) As Boolean
 
-            ' Any permission type other than NoAccess lets the item through, so the menu does not
+            ' Any permission type other than AccessDenied lets the item through, so the menu does not
             ' distinguish between the other permission levels. This dereferences
             ' Settings.WFSV.CurrentUser, so a current user must be set before CreateMenus runs.
-            If Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType(securityGroup, False) = RalnoRo.WinForms.Security.PermissionType.NoAccess Then
+            If Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType(securityGroup, False) = RalnoRo.WinForms.Security.PermissionType.AccessDenied Then
                 ' The instance check is skipped here, so an instance restriction can never show an
                 ' item that the permission check has already hidden.
                 Return False

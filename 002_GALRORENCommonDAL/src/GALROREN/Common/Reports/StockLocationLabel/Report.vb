@@ -83,8 +83,7 @@ Public Class Report
 
         _report.AddTextSection(
                 _compositeConsignmentClientName,
-                Alignment:=AlignmentH.Center,
-                VerticalSpacerSize:=20)
+                Alignment:=AlignmentH.MiddleCenter)
 
         _report.AddVerticalSpacerSection(1, 20, False)
 
@@ -93,15 +92,14 @@ Public Class Report
         _report.AddImage(
             New Drawing.Bitmap(New NetBarcode.Barcode(_stockLocationName, NetBarcode.Type.Code128B, False).GetImage),
             Nothing,
-            AlignmentH.Center,
+            AlignmentH.MiddleCenter,
             1,
             450,
             200)
 
         _report.AddTextSection(
                 _stockLocationName,
-                Alignment:=AlignmentH.Center,
-                VerticalSpacerSize:=20)
+                Alignment:=AlignmentH.MiddleCenter)
 
     End Sub
 

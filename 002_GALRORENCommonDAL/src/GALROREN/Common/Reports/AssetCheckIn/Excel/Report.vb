@@ -63,31 +63,31 @@ Namespace Global.GALROREN.Common.Reports.AssetCheckIn.Excel
         End Function
 
         Private Sub AssetCheckIn_ListGrid()
-            Dim sectionGrid As New Csr.Sections.GridSection(_report.PageType, _assetCheckIn_ListCacheItem.Data, Csr.Constants.AbstractBorderType.Top_Bottom, fontSize:=8, summaryText:="Total")
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.DELIVERYPALLETSTOCKLOCATIONNAME, Csr.Constants.ColumnType.Text, label:="Delivery" & vbCrLf & "Pallet", width:=120)
+            Dim sectionGrid As New Csr.Sections.GridSection(_report.PageType, _assetCheckIn_ListCacheItem.Data, Csr.Constants.AbstractBorderType.HorizontalLines, fontSize:=8, aggregateLeftHandSideText:="Total")
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.DELIVERYPALLETSTOCKLOCATIONNAME, Csr.Constants.ColumnType.TextColumn, caption:="Delivery" & vbCrLf & "Pallet", width:=120)
             ' The column is Text, so the date is rendered by the format string: day, short month
             ' name, four-digit year and 24-hour time.
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.ADDEDDATETIME, Csr.Constants.ColumnType.Text, label:="API Call" & vbCrLf & "Date/Time", width:=140, alignmentH:=Csr.Constants.AlignmentH.Centre, format:="{0:dd MMM yyyy HH:mm}")
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.UNIQUEIDENTIFIER, Csr.Constants.ColumnType.Text, label:="Unique" & vbCrLf & "Identifier", width:=150)
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.ASSETSERIALNO, Csr.Constants.ColumnType.Text, label:="Serial No", width:=150)
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.ASSETTYPENAME, Csr.Constants.ColumnType.Text, label:="Asset Type", width:=120)
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.ASSETMODEL, Csr.Constants.ColumnType.Text, label:="Model", width:=120)
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.MANUFACTURER, Csr.Constants.ColumnType.Text, label:="Manufacturer", width:=150)
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.MODULESERIALNO, Csr.Constants.ColumnType.Text, label:="Module" & vbCrLf & "Serial No", width:=150)
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.BADGE, Csr.Constants.ColumnType.Text, label:="Badge", width:=150)
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.LABEL, Csr.Constants.ColumnType.Text, label:="Label", width:=150)
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.MANUFACTURERSERIALNO, Csr.Constants.ColumnType.Text, label:="Manufacturer" & vbCrLf & "Serial / GUID", width:=150)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.ADDEDDATETIME, Csr.Constants.ColumnType.TextColumn, caption:="API Call" & vbCrLf & "Date/Time", width:=140, alignment:=Csr.Constants.AlignmentH.MiddleCenter, format:="{0:dd MMM yyyy HH:mm}")
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.UNIQUEIDENTIFIER, Csr.Constants.ColumnType.TextColumn, caption:="Unique" & vbCrLf & "Identifier", width:=150)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.ASSETSERIALNO, Csr.Constants.ColumnType.TextColumn, caption:="Serial No", width:=150)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.ASSETTYPENAME, Csr.Constants.ColumnType.TextColumn, caption:="Asset Type", width:=120)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.ASSETMODEL, Csr.Constants.ColumnType.TextColumn, caption:="Model", width:=120)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.MANUFACTURER, Csr.Constants.ColumnType.TextColumn, caption:="Manufacturer", width:=150)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.MODULESERIALNO, Csr.Constants.ColumnType.TextColumn, caption:="Module" & vbCrLf & "Serial No", width:=150)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.BADGE, Csr.Constants.ColumnType.TextColumn, caption:="Badge", width:=150)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.LABEL, Csr.Constants.ColumnType.TextColumn, caption:="Label", width:=150)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.MANUFACTURERSERIALNO, Csr.Constants.ColumnType.TextColumn, caption:="Manufacturer" & vbCrLf & "Serial / GUID", width:=150)
             ' {0:f0} gives no decimals and no group separator, so 2019 shows as 2019 and not 2,019
             ' as n0 would.
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.MANUFACTUREYEAR, Csr.Constants.ColumnType.Integer, label:="Year of" & vbCrLf & "Manufacture", width:=60, alignmentH:=Csr.Constants.AlignmentH.Right, format:="{0:f0}")
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.HASATTACHEDASSET, Csr.Constants.ColumnType.TrueFalse, label:="Attached" & vbCrLf & "Asset?", width:=60, alignmentH:=Csr.Constants.AlignmentH.Centre)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.MANUFACTUREYEAR, Csr.Constants.ColumnType.MaskedColumn, caption:="Year of" & vbCrLf & "Manufacture", width:=60, alignment:=Csr.Constants.AlignmentH.MiddleRight, format:="{0:f0}")
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.HASATTACHEDASSET, Csr.Constants.ColumnType.CheckboxColumn, caption:="Attached" & vbCrLf & "Asset?", width:=60, alignment:=Csr.Constants.AlignmentH.MiddleCenter)
             ' The message columns are the widest at 300 so that short messages stay readable on an
             ' A4 landscape page.
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.SHORTERRORMESSAGE, Csr.Constants.ColumnType.Text, label:="Error" & vbCrLf & "Message", width:=300)
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.SHORTWARNINGMESSAGE, Csr.Constants.ColumnType.Text, label:="Warning" & vbCrLf & "Message", width:=300)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.SHORTERRORMESSAGE, Csr.Constants.ColumnType.TextColumn, caption:="Error" & vbCrLf & "Message", width:=300)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.SHORTWARNINGMESSAGE, Csr.Constants.ColumnType.TextColumn, caption:="Warning" & vbCrLf & "Message", width:=300)
             ' f0 keeps the lane as a plain whole number, for example 3.
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.LANENO, Csr.Constants.ColumnType.Integer, label:="Conveyor" & vbCrLf & "Lane", width:=60, alignmentH:=Csr.Constants.AlignmentH.Right, format:="{0:f0}")
-            sectionGrid.AddColumn(AssetCheckIn_List.Fields.CONVEYORSTATUSNAME, Csr.Constants.ColumnType.Text, label:="Status", width:=150)
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.LANENO, Csr.Constants.ColumnType.MaskedColumn, caption:="Conveyor" & vbCrLf & "Lane", width:=60, alignment:=Csr.Constants.AlignmentH.MiddleRight, format:="{0:f0}")
+            sectionGrid.AddColumn(AssetCheckIn_List.Fields.CONVEYORSTATUSNAME, Csr.Constants.ColumnType.TextColumn, caption:="Status", width:=150)
             _report.AddSection(sectionGrid)
         End Sub
 

@@ -54,18 +54,18 @@ Namespace Global.GALROREN.Common.Reports.AssetModel.Excel
         End Function
 
         Private Sub AssetModelGrid()
-            Dim sectionGrid As New Csr.Sections.GridSection(_report.PageType, _assetModelCacheItem.Data, Csr.Constants.AbstractBorderType.Top_Bottom, fontSize:=8, summaryText:="Total")
-            sectionGrid.AddColumn(Silos.AssetModel.Fields.ASSETTYPENAME, Csr.Constants.ColumnType.Text, label:="Asset Type", width:=150)
-            sectionGrid.AddColumn(Silos.AssetModel.Fields.ASSETMODELNAME, Csr.Constants.ColumnType.Text, label:="Model", width:=150)
-            sectionGrid.AddColumn(Silos.AssetModel.Fields.ASSETMODELTEXT, Csr.Constants.ColumnType.Text, label:="Auto Check In Text", width:=120)
+            Dim sectionGrid As New Csr.Sections.GridSection(_report.PageType, _assetModelCacheItem.Data, Csr.Constants.AbstractBorderType.HorizontalLines, fontSize:=8, aggregateLeftHandSideText:="Total")
+            sectionGrid.AddColumn(Silos.AssetModel.Fields.ASSETTYPENAME, Csr.Constants.ColumnType.TextColumn, caption:="Asset Type", width:=150)
+            sectionGrid.AddColumn(Silos.AssetModel.Fields.ASSETMODELNAME, Csr.Constants.ColumnType.TextColumn, caption:="Model", width:=150)
+            sectionGrid.AddColumn(Silos.AssetModel.Fields.ASSETMODELTEXT, Csr.Constants.ColumnType.TextColumn, caption:="Auto Check In Text", width:=120)
             ' vbCrLf splits the header over two lines so it fits the narrow 90 column.
-            sectionGrid.AddColumn(Silos.AssetModel.Fields.HASMODULESERIALNO, Csr.Constants.ColumnType.TrueFalse, label:="Module" & vbCrLf & "Serial No?", width:=90, alignmentH:=Csr.Constants.AlignmentH.Centre)
-            sectionGrid.AddColumn(Silos.AssetModel.Fields.SMARTMETERGROUPNAME, Csr.Constants.ColumnType.Text, label:="Smart Meter" & vbCrLf & "Group", width:=150)
-            sectionGrid.AddColumn(Silos.AssetModel.Fields.HAZARDGROUPNAME, Csr.Constants.ColumnType.Text, label:="Hazard Group", width:=150)
-            sectionGrid.AddColumn(Silos.AssetModel.Fields.ISACTIVE, Csr.Constants.ColumnType.TrueFalse, label:="Active?", width:=90, alignmentH:=Csr.Constants.AlignmentH.Centre)
+            sectionGrid.AddColumn(Silos.AssetModel.Fields.HASMODULESERIALNO, Csr.Constants.ColumnType.CheckboxColumn, caption:="Module" & vbCrLf & "Serial No?", width:=90, alignment:=Csr.Constants.AlignmentH.MiddleCenter)
+            sectionGrid.AddColumn(Silos.AssetModel.Fields.SMARTMETERGROUPNAME, Csr.Constants.ColumnType.TextColumn, caption:="Smart Meter" & vbCrLf & "Group", width:=150)
+            sectionGrid.AddColumn(Silos.AssetModel.Fields.HAZARDGROUPNAME, Csr.Constants.ColumnType.TextColumn, caption:="Hazard Group", width:=150)
+            sectionGrid.AddColumn(Silos.AssetModel.Fields.ISACTIVE, Csr.Constants.ColumnType.CheckboxColumn, caption:="Active?", width:=90, alignment:=Csr.Constants.AlignmentH.MiddleCenter)
             ' {0:n0} adds group separators with no decimals, so 1234 shows as 1,234 where the
             ' culture uses commas.
-            sectionGrid.AddColumn(Silos.AssetModel.Fields.MANUFACTURERMODELCOUNT, Csr.Constants.ColumnType.Integer, label:="No of Manufacturers", width:=100, alignmentH:=Csr.Constants.AlignmentH.Right, format:="{0:n0}")
+            sectionGrid.AddColumn(Silos.AssetModel.Fields.MANUFACTURERMODELCOUNT, Csr.Constants.ColumnType.MaskedColumn, caption:="No of Manufacturers", width:=100, alignment:=Csr.Constants.AlignmentH.MiddleRight, format:="{0:n0}")
             _report.AddSection(sectionGrid)
         End Sub
 

@@ -91,29 +91,29 @@ Namespace Global.GALROREN.Common.Reports.AssetPreCheckIn_FullList.Excel
         Private Sub AssetPreCheckInItem_ExportListGrid()
 
             'Sections 
-            Dim grid = New Reporting.Sections.GridSection(_report.PageType, _assetPreCheckInItem_ExportListCacheItem.Data, gridBorderType:=Constants.AbstractBorderType.Bottom, gridUseAlternatingColors:=False, gridHeadingFontSize:=8, gridHeadingBorders:=False, gridTopMargin:=Nothing, gridHandlePageBreaks:=False, gridIsHidden:=False, summaryText:="Total", keepTogetherCount:=Nothing)
+            Dim grid = New Reporting.Sections.GridSection(_report.PageType, _assetPreCheckInItem_ExportListCacheItem.Data, borders:=Constants.AbstractBorderType.HorizontalLines, showAlternateLineShading:=False, headerFontSize:=8, aggregateLeftHandSideText:="Total", keepTogether:=Nothing)
 
             'Columns
-            grid.AddColumn(ASSETSERIALNO, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Serial No", width:=120)
+            grid.AddColumn(ASSETSERIALNO, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Serial No", width:=120)
             ' The column is typed as a string but given a date pattern, so the value shows as day,
             ' short month, year and 24-hour time. vbCrLf splits the heading over two lines.
-            grid.AddColumn(ADDEDDATETIME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Right, "Pre Check In" & vbCrLf & "Date/Time", width:=120, numberFormat:="{0:dd MMM yyyy HH:mm}")
-            grid.AddColumn(ADDEDBYUSERDISPLAYNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Pre Check In" & vbCrLf & "User", width:=120)
-            grid.AddColumn(CONSIGNMENTCLIENTNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Consignment Client", width:=150)
-            grid.AddColumn(TRACKINGCODE, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Tracking Code", width:=160)
-            grid.AddColumn(RETURNREASONNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Return Reason", width:=120)
+            grid.AddColumn(ADDEDDATETIME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleRight, "Pre Check In" & vbCrLf & "Date/Time", width:=120, format:="{0:dd MMM yyyy HH:mm}")
+            grid.AddColumn(ADDEDBYUSERDISPLAYNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Pre Check In" & vbCrLf & "User", width:=120)
+            grid.AddColumn(CONSIGNMENTCLIENTNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Consignment Client", width:=150)
+            grid.AddColumn(TRACKINGCODE, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Tracking Code", width:=160)
+            grid.AddColumn(RETURNREASONNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Return Reason", width:=120)
             ' This is the only boolean column in this grid; the rest are strings.
-            grid.AddColumn(WORKREQATCHECKINISYES, Constants.ColumnType.Column_BooleanType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Right, "Needs Work?", width:=90)
+            grid.AddColumn(WORKREQATCHECKINISYES, Constants.ColumnType.CheckboxColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleRight, "Needs Work?", width:=90)
             ' Uses the same pattern and two-line heading as the pre-check-in time, so both
             ' timestamps read alike.
-            grid.AddColumn(CHECKEDINDATETIME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Right, "Check In" & vbCrLf & "Date/Time", width:=120, numberFormat:="{0:dd MMM yyyy HH:mm}")
-            grid.AddColumn(CHECKEDINBYUSERDISPLAYNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Check In" & vbCrLf & "User", width:=120)
-            grid.AddColumn(ASSETTYPENAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Asset Type", width:=120)
-            grid.AddColumn(ASSETMODELNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Asset Model", width:=100)
-            grid.AddColumn(ASSETPRECHECKINSTATUSNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Status", width:=100)
+            grid.AddColumn(CHECKEDINDATETIME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleRight, "Check In" & vbCrLf & "Date/Time", width:=120, format:="{0:dd MMM yyyy HH:mm}")
+            grid.AddColumn(CHECKEDINBYUSERDISPLAYNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Check In" & vbCrLf & "User", width:=120)
+            grid.AddColumn(ASSETTYPENAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Asset Type", width:=120)
+            grid.AddColumn(ASSETMODELNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Asset Model", width:=100)
+            grid.AddColumn(ASSETPRECHECKINSTATUSNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Status", width:=100)
 
             ' A blank-line spacer follows the grid.
-            _report.AddSection(grid, Constants.SpacerType.Spacer_BlankLine)
+            _report.AddSection(grid, Constants.SpacerType.Full)
 
         End Sub
 

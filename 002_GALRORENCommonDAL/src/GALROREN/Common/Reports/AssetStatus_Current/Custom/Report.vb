@@ -119,12 +119,12 @@ Public Class Report
         ' One failed lookup throws and abandons the whole report, not just this section.
         If Not dataCI.Success Then Throw New CacheItemException(dataCI)
 
-        Dim gs As New Sections.GridSection(_report.PageType, dataCI.Data, AbstractBorderType.Line, False)
-        gs.AddColumn(DAL.Silos.AssetStatus_CurrentList.Fields.ASSETSTATUSNAME, ColumnType.Text, ColumnSummaryType.None, , "Asset Status")
+        Dim gs As New Sections.GridSection(_report.PageType, dataCI.Data, AbstractBorderType.HorizontalLines, False)
+        gs.AddColumn(DAL.Silos.AssetStatus_CurrentList.Fields.ASSETSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Asset Status")
         ' Sum adds a totals row. "{0:n0}" shows whole numbers with group separators, so 1234
         ' prints as "1,234" in an English culture.
-        gs.AddColumn(DAL.Silos.AssetStatus_CurrentList.Fields.TOTALCOUNT, ColumnType.Values, ColumnSummaryType.Sum, AlignmentH.Right, String.Format("No of{0}Assets", vbNewLine), , , 90, , , "{0:n0}")
-        _report.AddSection(gs, SpacerType.RowLine)
+        gs.AddColumn(DAL.Silos.AssetStatus_CurrentList.Fields.TOTALCOUNT, ColumnType.TextColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, String.Format("No of{0}Assets", vbNewLine), , , 90, , , "{0:n0}")
+        _report.AddSection(gs, SpacerType.Line)
     End Sub
 End Class
 End Namespace

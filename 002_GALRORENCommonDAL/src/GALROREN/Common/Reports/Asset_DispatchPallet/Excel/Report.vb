@@ -65,29 +65,29 @@ Namespace Global.GALROREN.Common.Reports.Asset_DispatchPallet.Excel
         Private Sub Asset_DispatchPalletListGrid()
 
             'Sections 
-            Dim grid = New Reporting.Sections.GridSection(_report.PageType, _asset_DispatchPalletListCacheItem.Data, gridBorderType:=Constants.AbstractBorderType.Bottom, gridUseAlternatingColors:=False, gridHeadingFontSize:=8, gridHeadingBorders:=False, gridTopMargin:=Nothing, gridHandlePageBreaks:=False, gridIsHidden:=False, summaryText:="Total", keepTogetherCount:=Nothing)
+            Dim grid = New Reporting.Sections.GridSection(_report.PageType, _asset_DispatchPalletListCacheItem.Data, borders:=Constants.AbstractBorderType.HorizontalLines, showAlternateLineShading:=False, headerFontSize:=8, aggregateLeftHandSideText:="Total", keepTogether:=Nothing)
 
             'Columns
-            grid.AddColumn(DISPATCHLAYERSTOCKLOCATIONNO, Constants.ColumnType.Column_NumbersOnly, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Center, "Layer", width:=60, numberFormat:="{0:f0}")
-            grid.AddColumn(ASSETSERIALNO, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Serial No", width:=120)
-            grid.AddColumn(CONSIGNMENTCLIENTNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Consignment" & vbCrLf & "Client", width:=120)
+            grid.AddColumn(DISPATCHLAYERSTOCKLOCATIONNO, Constants.ColumnType.MaskedColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleCenter, "Layer", width:=60, format:="{0:f0}")
+            grid.AddColumn(ASSETSERIALNO, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Serial No", width:=120)
+            grid.AddColumn(CONSIGNMENTCLIENTNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Consignment" & vbCrLf & "Client", width:=120)
             ' "{0:f0}" shows the number with no decimal places, so 1042.0 appears as "1042". The
             ' layer and dispatch order columns use the same format. A width of 60 leaves room only
             ' for short numbers under the two-line heading.
-            grid.AddColumn(SALESORDERNO, Constants.ColumnType.Column_NumbersOnly, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Center, "Consignment" & vbCrLf & "Order No", width:=60, numberFormat:="{0:f0}")
-            grid.AddColumn(DISPATCHORDERNO, Constants.ColumnType.Column_NumbersOnly, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Center, "Dispatch" & vbCrLf & "Order No", width:=60, numberFormat:="{0:f0}")
-            grid.AddColumn(OWNERCLIENTNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Owner", width:=200)
-            grid.AddColumn(SERVICECONTRACTNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Service Contract", width:=160)
-            grid.AddColumn(ASSETTYPENAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Asset Type", width:=160)
-            grid.AddColumn(ASSETMODELNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Model", width:=120)
-            grid.AddColumn(MODELGROUPNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Model" & vbCrLf & "Group", width:=160)
-            grid.AddColumn(RETURNREASONNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Return Reason", width:=160)
-            grid.AddColumn(CRITICALFAILURECATEGORYNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Critical Failure Category", width:=160)
-            grid.AddColumn(ASSETSTATUSNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Asset Status", width:=140)
-            grid.AddColumn(DISPATCHAPPROVEDSTATUSNAME, Constants.ColumnType.Column_StringType, Constants.ColumnSummaryType.Column_NoSummary, Constants.AlignmentH.Left, "Dispatch Status", width:=140)
+            grid.AddColumn(SALESORDERNO, Constants.ColumnType.MaskedColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleCenter, "Consignment" & vbCrLf & "Order No", width:=60, format:="{0:f0}")
+            grid.AddColumn(DISPATCHORDERNO, Constants.ColumnType.MaskedColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleCenter, "Dispatch" & vbCrLf & "Order No", width:=60, format:="{0:f0}")
+            grid.AddColumn(OWNERCLIENTNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Owner", width:=200)
+            grid.AddColumn(SERVICECONTRACTNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Service Contract", width:=160)
+            grid.AddColumn(ASSETTYPENAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Asset Type", width:=160)
+            grid.AddColumn(ASSETMODELNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Model", width:=120)
+            grid.AddColumn(MODELGROUPNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Model" & vbCrLf & "Group", width:=160)
+            grid.AddColumn(RETURNREASONNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Return Reason", width:=160)
+            grid.AddColumn(CRITICALFAILURECATEGORYNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Critical Failure Category", width:=160)
+            grid.AddColumn(ASSETSTATUSNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Asset Status", width:=140)
+            grid.AddColumn(DISPATCHAPPROVEDSTATUSNAME, Constants.ColumnType.TextColumn, Constants.ColumnSummaryType.None, Constants.AlignmentH.MiddleLeft, "Dispatch Status", width:=140)
 
             ' A blank-line spacer follows the grid, the same as in the pre-check-in report.
-            _report.AddSection(grid, Constants.SpacerType.Spacer_BlankLine)
+            _report.AddSection(grid, Constants.SpacerType.Full)
 
         End Sub
 

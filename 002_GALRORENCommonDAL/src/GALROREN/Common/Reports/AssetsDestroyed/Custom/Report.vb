@@ -40,24 +40,24 @@ Namespace Global.GALROREN.Common.Reports.AssetsDestroyed.Custom
 
             _destructionCertificateCacheItem = APSV.DataLayer.DestructionCertificate.Get(_destructionCertificateID)
             If Not _destructionCertificateCacheItem.Success Then Throw New Structures.CacheItemException(_destructionCertificateCacheItem)
-            If Not _destructionCertificateCacheItem.IsSingleRow Then Throw New Structures.CacheItemException(_destructionCertificateCacheItem, SingleRowCheck:=True)
+            If Not _destructionCertificateCacheItem.IsSingleRow Then Throw New Structures.CacheItemException(_destructionCertificateCacheItem, isSingleRowDataError:=True)
 
             _destructionCertificate_AssetListCacheItem = APSV.DataLayer.DestructionCertificate_AssetList.Get(_destructionCertificateID)
             If Not _destructionCertificate_AssetListCacheItem.Success Then Throw New Structures.CacheItemException(_destructionCertificate_AssetListCacheItem)
 
             _configCacheItem = APSV.DataLayer.Config.Get()
             If Not _configCacheItem.Success Then Throw New Structures.CacheItemException(_configCacheItem)
-            If Not _configCacheItem.IsSingleRow Then Throw New Structures.CacheItemException(_configCacheItem, SingleRowCheck:=True)
+            If Not _configCacheItem.IsSingleRow Then Throw New Structures.CacheItemException(_configCacheItem, isSingleRowDataError:=True)
 
             ' Rows(0) is reached only after the single-row checks above. A null in either flag
             ' column makes Field(Of Boolean) throw.
-            _isUnsigned = _destructionCertificateCacheItem.Data.Rows(0).Field(Of Boolean)(DestructionCertificate.Fields.ISUNSIGNED)
-            _isWEEE = _destructionCertificateCacheItem.Data.Rows(0).Field(Of Boolean)(DestructionCertificate.Fields.ISWEEE)
+            _isUnsigned = _destructionCertificateCacheItem.Data.Rows(0).Field(Of Boolean)(DAL.Silos.DestructionCertificate.Fields.ISUNSIGNED)
+            _isWEEE = _destructionCertificateCacheItem.Data.Rows(0).Field(Of Boolean)(DAL.Silos.DestructionCertificate.Fields.ISWEEE)
 
             _reportTitle = "Assets Destroyed"
             ' A prefix of "ABC" gives "ABC - Assets Destroyed". A null prefix gives " - Assets
             ' Destroyed".
-            _DocumentFileName = $"{_destructionCertificateCacheItem.Data.Rows(0).Field(Of String)(DestructionCertificate.Fields.CERTIFICATEFILENAMEPREFIX)} - {_reportTitle}"
+            _DocumentFileName = $"{_destructionCertificateCacheItem.Data.Rows(0).Field(Of String)(DAL.Silos.DestructionCertificate.Fields.CERTIFICATEFILENAMEPREFIX)} - {_reportTitle}"
         End Sub
 
         ''' <summary>
@@ -83,24 +83,24 @@ Namespace Global.GALROREN.Common.Reports.AssetsDestroyed.Custom
 
         Private Sub DetailsSection()
 
-            Dim listSection As New RalnoRo.Reporting.Sections.ListSection(_report.PageType, _destructionCertificateCacheItem.Data, itemSpacingAfter:=8, leftLineBorderType:=BorderType.OuterFrameOnly, rightLineBorderType:=BorderType.OuterFrameOnly)
+            Dim listSection As New RalnoRo.Reporting.Sections.ListSection(_report.PageType, _destructionCertificateCacheItem.Data, captionBorderType:=BorderType.All, borderType:=BorderType.All)
 
             ' Added before the details list so the red DRAFT banner sits above the certificate
             ' fields.
             If _isUnsigned = True Then
-                _report.AddTextSection("DRAFT", alignmentH:=AlignmentH.Centre, leftLineBorderType:=AbstractBorderType.None, textSize:=36, textColour:=Color.Red)
+                _report.AddTextSection("DRAFT", alignment:=AlignmentH.MiddleCenter, borders:=AbstractBorderType.None, fontSize:=36, fontColour:=Color.Red)
             End If
 
             With listSection.NewColumn(150)
-                .AddItem("Certificate Number:", DestructionCertificate.Fields.CERTIFICATENOTEXT)
+                .AddItem("Certificate Number:", DAL.Silos.DestructionCertificate.Fields.CERTIFICATENOTEXT)
                 ' WEEE certificates show the label "WEEE Permit Number:" and others show "Permit
                 ' Number:".
-                .AddItem($"{If(_isWEEE = True, "WEEE ", "")}Permit Number:", DestructionCertificate.Fields.PERMITNO)
-                .AddItem("Secure Destruction Date:", DestructionCertificate.Fields.DESTROYEDDATE, stringFormat:="{0:dd/MM/yyyy}")
-                .AddItem("Asset Type:", DestructionCertificate.Fields.ASSETTYPENAME)
+                .AddItem($"{If(_isWEEE = True, "WEEE ", "")}Permit Number:", DAL.Silos.DestructionCertificate.Fields.PERMITNO)
+                .AddItem("Secure Destruction Date:", DAL.Silos.DestructionCertificate.Fields.DESTROYEDDATE, format:="{0:dd/MM/yyyy}")
+                .AddItem("Asset Type:", DAL.Silos.DestructionCertificate.Fields.ASSETTYPENAME)
             End With
 
-            _report.AddSection(listSection, spacerType:=SpacerType.Padding)
+            _report.AddSection(listSection, spacerType:=SpacerType.Full)
 
         End Sub
 
@@ -108,16 +108,16 @@ Namespace Global.GALROREN.Common.Reports.AssetsDestroyed.Custom
 
             ' The grid is bound to the asset list, not to the certificate row that is the report's
             ' data source.
-            Dim gridSection As New RalnoRo.Reporting.Sections.GridSection(_report.PageType, _destructionCertificate_AssetListCacheItem.Data, AbstractBorderType.OuterFrameOnly, textSize:=8, totalTitle:="Total")
+            Dim gridSection As New RalnoRo.Reporting.Sections.GridSection(_report.PageType, _destructionCertificate_AssetListCacheItem.Data, AbstractBorderType.Outer, fontSize:=8, aggregateLeftHandSideText:="Total")
 
-            gridSection.AddColumn(DestructionCertificate_AssetList.Fields.ASSETSERIALNO, width:=150, headerDescription:="Asset Serial Number")
+            gridSection.AddColumn(DestructionCertificate_AssetList.Fields.ASSETSERIALNO, width:=150, caption:="Asset Serial Number")
             gridSection.AddColumn(DestructionCertificate_AssetList.Fields.COMPOSITEDELIVERYDATE,
                                 width:=150,
-                                headerDescription:="Delivery Date",
-                                stringFormat:="{0:dd/MM/yyyy}")
-            gridSection.AddColumn(DestructionCertificate_AssetList.Fields.DESTROYEDQTY, headerDescription:="Asset Quantity", alignmentH:=AlignmentH.Right)
+                                caption:="Delivery Date",
+                                format:="{0:dd/MM/yyyy}")
+            gridSection.AddColumn(DestructionCertificate_AssetList.Fields.DESTROYEDQTY, caption:="Asset Quantity", alignment:=AlignmentH.MiddleRight)
 
-            _report.AddSection(gridSection, spacerType:=SpacerType.Padding)
+            _report.AddSection(gridSection, spacerType:=SpacerType.Full)
 
         End Sub
 

@@ -13,8 +13,8 @@ Namespace Global.GALROREN.Common.Reports.ClientAssetImport_TorviNo_InvaldImport.
         Implements IReport
 
         Private _report As RalnoRoReport
-        Private ReadOnly _clientAssetImport_TorviNo_InvalidImportCacheItem As CacheItem
-        Public ReadOnly Property DocumentFileName As String = "TorviNo Import Invalid Assets Report"
+        Private ReadOnly _clientAssetImport_TorviNo_InvalidImportCacheItem As Framework.CacheItem
+        Public ReadOnly Property DocumentFileName As String = "TorviNo Import Invalid Assets Report" Implements IReport.DocumentFileName
 
         Public Sub New()
 
@@ -46,12 +46,12 @@ Namespace Global.GALROREN.Common.Reports.ClientAssetImport_TorviNo_InvaldImport.
             Dim grid = New GridSection(_report.PageType, _clientAssetImport_TorviNo_InvalidImportCacheItem.Data, , , fontsize)
             ' vbCrLf splits the header over two lines, and "{0:f0}" shows the row number with no
             ' decimals.
-            grid.AddColumn(Fields.ROWNO, ColumnType.Number, ColumnSummaryType.None, AlignmentH.Center, "Excel" & vbCrLf & "Row No", "", Nothing, 90, , , "{0:f0}")
-            grid.AddColumn(Fields.SERIALNUMBER, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Serial Number", "", Nothing, 150)
-            grid.AddColumn(Fields.ASSETTYPE, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Asset Type", "", Nothing, 150)
-            grid.AddColumn(Fields.ERRORMESSAGE, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Error Message")
+            grid.AddColumn(Fields.ROWNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Excel" & vbCrLf & "Row No", "", Nothing, 90, , , "{0:f0}")
+            grid.AddColumn(Fields.SERIALNUMBER, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Serial Number", "", Nothing, 150)
+            grid.AddColumn(Fields.ASSETTYPE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Type", "", Nothing, 150)
+            grid.AddColumn(Fields.ERRORMESSAGE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Error Message")
 
-            _report.AddSection(grid, SpacerType.ONE)
+            _report.AddSection(grid, SpacerType.Full)
         End Sub
 
     End Class

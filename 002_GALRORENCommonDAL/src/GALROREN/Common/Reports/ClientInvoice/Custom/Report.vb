@@ -94,53 +94,53 @@ Namespace Global.GALROREN.Common.Reports.ClientInvoice.Custom
 
         Private Sub HeaderFooterSection()
 
-            _report.AddHeaderSection(Custom.CustomCommon.InvoiceHeader(_reportTitle))
+            _report.AddHeaderSection(CustomCommon.InvoiceHeader(_reportTitle))
             _report.AddFooterSection(Common.GenericFooter)
 
         End Sub
 
         Private Sub DetailsSection()
 
-            Dim sectionDetails = New RalnoRo.Reporting.Sections.ListSection(_report.PageType, _clientInvoiceCacheItem.Data, CacheRow:=Nothing)
+            Dim sectionDetails = New RalnoRo.Reporting.Sections.ListSection(_report.PageType, _clientInvoiceCacheItem.Data, dataRow:=Nothing)
 
             Dim leftcolumn = sectionDetails.NewColumn(150)
 
             leftcolumn.AddItem("Client:", DAL.Silos.ClientInvoice.Fields.CLIENTNAME)
             leftcolumn.AddItem("Address:", DAL.Silos.ClientInvoice.Fields.FULLADDRESS)
             ' Items with an empty label and value act as spacer lines between groups.
-            leftcolumn.AddItem("", Value:="")
+            leftcolumn.AddItem("", staticText:="")
 
             ' Field(Of Date) throws on a null FROMDATE or TODATE, so both must be filled when
             ' ISNOTMANUAL is set.
             If _clientInvoiceCacheItem.Data.Rows(0).Field(Of Boolean)(DAL.Silos.ClientInvoice.Fields.ISNOTMANUAL) Then
-                leftcolumn.AddItem("Statement Date:", DAL.Silos.ClientInvoice.Fields.STATEMENTDATE, StringFormat:="{0:dd/MM/yyyy}")
-                leftcolumn.AddItem("Statement Period :", Value:=$"{_clientInvoiceCacheItem.Data.Rows(0).Field(Of Date)(DAL.Silos.ClientInvoice.Fields.FROMDATE):dd/MM/yyyy} to {_clientInvoiceCacheItem.Data.Rows(0).Field(Of Date)(DAL.Silos.ClientInvoice.Fields.TODATE):dd/MM/yyyy}")
-                leftcolumn.AddItem("", Value:="")
+                leftcolumn.AddItem("Statement Date:", DAL.Silos.ClientInvoice.Fields.STATEMENTDATE, format:="{0:dd/MM/yyyy}")
+                leftcolumn.AddItem("Statement Period :", staticText:=$"{_clientInvoiceCacheItem.Data.Rows(0).Field(Of Date)(DAL.Silos.ClientInvoice.Fields.FROMDATE):dd/MM/yyyy} to {_clientInvoiceCacheItem.Data.Rows(0).Field(Of Date)(DAL.Silos.ClientInvoice.Fields.TODATE):dd/MM/yyyy}")
+                leftcolumn.AddItem("", staticText:="")
             End If
 
-            leftcolumn.AddItem(Label:=$"{If(Not _IsInvoice, "Statement Number", "Invoice Number")}", FieldName:=DAL.Silos.ClientInvoice.Fields.INVOICEREF)
+            leftcolumn.AddItem(caption:=$"{If(Not _IsInvoice, "Statement Number", "Invoice Number")}", field:=DAL.Silos.ClientInvoice.Fields.INVOICEREF)
             If Not _IsInvoice Then
-                leftcolumn.AddItem(Label:="Version Number:", FieldName:=DAL.Silos.ClientInvoice.Fields.STATEMENTVERSIONNO)
+                leftcolumn.AddItem(caption:="Version Number:", field:=DAL.Silos.ClientInvoice.Fields.STATEMENTVERSIONNO)
             End If
 
             If _IsInvoice Then
-                leftcolumn.AddItem("Invoice Date:", DAL.Silos.ClientInvoice.Fields.INVOICEDATE, StringFormat:="{0:dd/MM/yyyy}")
-                leftcolumn.AddItem("Invoice Due Date:", DAL.Silos.ClientInvoice.Fields.INVOICEDUEDATE, StringFormat:="{0:dd/MM/yyyy}")
+                leftcolumn.AddItem("Invoice Date:", DAL.Silos.ClientInvoice.Fields.INVOICEDATE, format:="{0:dd/MM/yyyy}")
+                leftcolumn.AddItem("Invoice Due Date:", DAL.Silos.ClientInvoice.Fields.INVOICEDUEDATE, format:="{0:dd/MM/yyyy}")
                 leftcolumn.AddItem("Client PO Reference:", DAL.Silos.ClientInvoice.Fields.CLIENTPOREF)
-                leftcolumn.AddItem("", Value:="")
+                leftcolumn.AddItem("", staticText:="")
             End If
 
-            leftcolumn.AddItem("Invoice Total Exc VAT:", DAL.Silos.ClientInvoice.Fields.TOTALPRICEEXCVAT, StringFormat:="{0:c2}")
-            leftcolumn.AddItem("Invoice Total VAT:", DAL.Silos.ClientInvoice.Fields.TOTALPRICEVAT, StringFormat:="{0:c2}")
-            leftcolumn.AddItem("Invoice Total Inc VAT:", DAL.Silos.ClientInvoice.Fields.TOTALPRICEINCVAT, StringFormat:="{0:c2}")
+            leftcolumn.AddItem("Invoice Total Exc VAT:", DAL.Silos.ClientInvoice.Fields.TOTALPRICEEXCVAT, format:="{0:c2}")
+            leftcolumn.AddItem("Invoice Total VAT:", DAL.Silos.ClientInvoice.Fields.TOTALPRICEVAT, format:="{0:c2}")
+            leftcolumn.AddItem("Invoice Total Inc VAT:", DAL.Silos.ClientInvoice.Fields.TOTALPRICEINCVAT, format:="{0:c2}")
 
             Dim rightcolumn = sectionDetails.NewColumn(150)
 
             rightcolumn.AddItem("Invoice Type", DAL.Silos.ClientInvoice.Fields.INVOICETYPENAME)
             rightcolumn.AddItem("Invoicing Requirement", DAL.Silos.ClientInvoice.Fields.CLIENTINVOICEGROUPTYPENAME)
-            rightcolumn.AddItem("Frequency", DAL.Silos.ClientInvoice.Fields.INVOICEFREQUENCYNAME, Boldfld:=True)
-            rightcolumn.AddItem("Consignment Order No", DAL.Silos.ClientInvoice.Fields.SALESORDERNO, Boldfld:=True)
-            rightcolumn.AddItem("Consignment Invoice Group", DAL.Silos.ClientInvoice.Fields.CLIENTINVOICEGROUPNAME, Boldfld:=True)
+            rightcolumn.AddItem("Frequency", DAL.Silos.ClientInvoice.Fields.INVOICEFREQUENCYNAME)
+            rightcolumn.AddItem("Consignment Order No", DAL.Silos.ClientInvoice.Fields.SALESORDERNO)
+            rightcolumn.AddItem("Consignment Invoice Group", DAL.Silos.ClientInvoice.Fields.CLIENTINVOICEGROUPNAME)
 
             _report.AddSection(sectionDetails)
 
@@ -150,19 +150,19 @@ Namespace Global.GALROREN.Common.Reports.ClientInvoice.Custom
 
             ' Grid-wide totals are turned off; only the Exc VAT column is summed, through its own
             ' ColumnSummary.
-            Dim grdSection = New RalnoRo.Reporting.Sections.GridSection(_report.PageType, _clientInvoiceSummaryLine_FullList.Data, RalnoRo.Reporting.Constants.BorderType.FooterOnly, bolTotaliseEnabled:=False)
+            Dim grdSection = New RalnoRo.Reporting.Sections.GridSection(_report.PageType, _clientInvoiceSummaryLine_FullList.Data, RalnoRo.Reporting.Constants.AbstractBorderType.HorizontalLines)
 
-            grdSection.AddColumn(fieldName:=ClientInvoiceSummaryLine_FullList.Fields.INVOICELINENO, fieldHeading:="Line", DataWidth:=40)
-            grdSection.AddColumn(fieldName:=ClientInvoiceSummaryLine_FullList.Fields.INVOICELINETYPENAME, fieldHeading:="Type", DataWidth:=120)
-            grdSection.AddColumn(fieldName:=ClientInvoiceSummaryLine_FullList.Fields.DESCRIPTION, fieldHeading:=$"Asset Type/{vbNewLine}Description")
+            grdSection.AddColumn(field:=ClientInvoiceSummaryLine_FullList.Fields.INVOICELINENO, caption:="Line", width:=40)
+            grdSection.AddColumn(field:=ClientInvoiceSummaryLine_FullList.Fields.INVOICELINETYPENAME, caption:="Type", width:=120)
+            grdSection.AddColumn(field:=ClientInvoiceSummaryLine_FullList.Fields.DESCRIPTION, caption:=$"Asset Type/{vbNewLine}Description")
             ' For example, 1234.5 shows as "1,234.5" and 2 shows as "2", with at most two decimal
             ' places.
-            grdSection.AddColumn(fieldName:=ClientInvoiceSummaryLine_FullList.Fields.ITEMQTY, fieldHeading:="Qty", DataWidth:=60, StringFormat:="{0:###,0.##}")
+            grdSection.AddColumn(field:=ClientInvoiceSummaryLine_FullList.Fields.ITEMQTY, caption:="Qty", width:=60, format:="{0:###,0.##}")
             ' The Item Price column is added only when the invoice has a debit or credit line.
             If _clientInvoiceCacheItem.Data.Rows(0).Field(Of Boolean)(DAL.Silos.ClientInvoice.Fields.HASCLIENTINVOICEDEBITLINE) OrElse _clientInvoiceCacheItem.Data.Rows(0).Field(Of Boolean)(DAL.Silos.ClientInvoice.Fields.HASCLIENTINVOICECREDITLINE) Then
-                grdSection.AddColumn(fieldName:=ClientInvoiceSummaryLine_FullList.Fields.ITEMPRICE, fieldHeading:="Item Price", DataWidth:=60, StringFormat:="{0:c2}")
+                grdSection.AddColumn(field:=ClientInvoiceSummaryLine_FullList.Fields.ITEMPRICE, caption:="Item Price", width:=60, format:="{0:c2}")
             End If
-            grdSection.AddColumn(fieldName:=ClientInvoiceSummaryLine_FullList.Fields.TOTALPRICEEXCVAT, fieldHeading:=$"Total{vbNewLine}Exc VAT", ColumnSummary:=RalnoRo.Reporting.Constants.ColumnSummaryType.Sum, DataWidth:=80, StringFormat:="{0:c2}")
+            grdSection.AddColumn(field:=ClientInvoiceSummaryLine_FullList.Fields.TOTALPRICEEXCVAT, caption:=$"Total{vbNewLine}Exc VAT", columnSummaryType:=RalnoRo.Reporting.Constants.ColumnSummaryType.Sum, width:=80, format:="{0:c2}")
             _report.AddSection(grdSection)
 
         End Sub

@@ -135,30 +135,30 @@ Public Class Report
             itemLimit:=Nothing,
             groupByTotals:=False,
             useGroupBackColours:=False,
-            groupByTotalRowLabel:="Total")
+            aggregateLeftHandSideText:="Total")
 
         With Section1
             ' Columns print left to right in this order. The widths add up to 1330, so adding or
             ' widening a column raises that total.
-            .AddColumn(ClientInvoice_List.Fields.INVOICEREF, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Ref", width:=90)
+            .AddColumn(ClientInvoice_List.Fields.INVOICEREF, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Ref", width:=90)
             ' f0 rounds to a whole number, so a version stored as 2.0 prints as 2.
-            .AddColumn(ClientInvoice_List.Fields.STATEMENTVERSIONNO, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Centre, "Version" & vbNewLine & "No", dataFormatString:="{0:f0}", width:=60)
-            .AddColumn(ClientInvoice_List.Fields.STATEMENTDATE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Right, "Statement" & vbNewLine & "Date", width:=90, dataFormatString:="{0:dd MMM yyyy}")
-            .AddColumn(ClientInvoice_List.Fields.INVOICEDATE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Right, "Invoice" & vbNewLine & "Date", width:=90, dataFormatString:="{0:dd MMM yyyy}")
+            .AddColumn(ClientInvoice_List.Fields.STATEMENTVERSIONNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Version" & vbNewLine & "No", format:="{0:f0}", width:=60)
+            .AddColumn(ClientInvoice_List.Fields.STATEMENTDATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Statement" & vbNewLine & "Date", width:=90, format:="{0:dd MMM yyyy}")
+            .AddColumn(ClientInvoice_List.Fields.INVOICEDATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Invoice" & vbNewLine & "Date", width:=90, format:="{0:dd MMM yyyy}")
 
-            .AddColumn(ClientInvoice_List.Fields.CLIENTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Client", width:=150)
-            .AddColumn(ClientInvoice_List.Fields.INVOICETYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Type", width:=90)
-            .AddColumn(ClientInvoice_List.Fields.INVOICEFREQUENCYNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Frequency", width:=90)
-            .AddColumn(ClientInvoice_List.Fields.FROMDATE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Right, "Period" & vbNewLine & "From Date", width:=90, dataFormatString:="{0:dd MMM yyyy}")
-            .AddColumn(ClientInvoice_List.Fields.TODATE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Right, "Period" & vbNewLine & "To Date", width:=90, dataFormatString:="{0:dd MMM yyyy}")
+            .AddColumn(ClientInvoice_List.Fields.CLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Client", width:=150)
+            .AddColumn(ClientInvoice_List.Fields.INVOICETYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Type", width:=90)
+            .AddColumn(ClientInvoice_List.Fields.INVOICEFREQUENCYNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Frequency", width:=90)
+            .AddColumn(ClientInvoice_List.Fields.FROMDATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Period" & vbNewLine & "From Date", width:=90, format:="{0:dd MMM yyyy}")
+            .AddColumn(ClientInvoice_List.Fields.TODATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Period" & vbNewLine & "To Date", width:=90, format:="{0:dd MMM yyyy}")
 
             ' c2 gives two decimals with the current culture's currency symbol, so the symbol
             ' depends on the running culture, not on the data.
-            .AddColumn(ClientInvoice_List.Fields.TOTALPRICEEXCVAT, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Centre, "Total Exc VAT", width:=100, dataFormatString:="{0:c2}")
-            .AddColumn(ClientInvoice_List.Fields.CLIENTINVOICEGROUPTYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Invoice" & vbNewLine & "Requirement", width:=90)
-            .AddColumn(ClientInvoice_List.Fields.CLIENTINVOICEGROUPNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Client" & vbNewLine & "Invoice Group", width:=90)
-            .AddColumn(ClientInvoice_List.Fields.SALESORDERNO, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Centre, "Consignment" & vbNewLine & "Order No", width:=60, dataFormatString:="{0:f0}")
-            .AddColumn(ClientInvoice_List.Fields.INVOICESTATUSNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Status", width:=150)
+            .AddColumn(ClientInvoice_List.Fields.TOTALPRICEEXCVAT, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Total Exc VAT", width:=100, format:="{0:c2}")
+            .AddColumn(ClientInvoice_List.Fields.CLIENTINVOICEGROUPTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Invoice" & vbNewLine & "Requirement", width:=90)
+            .AddColumn(ClientInvoice_List.Fields.CLIENTINVOICEGROUPNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Client" & vbNewLine & "Invoice Group", width:=90)
+            .AddColumn(ClientInvoice_List.Fields.SALESORDERNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Consignment" & vbNewLine & "Order No", width:=60, format:="{0:f0}")
+            .AddColumn(ClientInvoice_List.Fields.INVOICESTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Status", width:=150)
         End With
 
         _report.AddSection(Section1, SpacerType.None)

@@ -103,50 +103,50 @@ Namespace Global.GALROREN.Common.Reports.ClientInvoiceLine.Excel
         Private Sub ClientInvoiceLine_ExportListGrid()
             ' The grid is bound to the same data object the report was created with. Both must
             ' come from the one cache item.
-            Dim grid As New GridSection(_report.PageType, _clientInvoiceLine_ExportListCacheItem.Data, AbstractBorderType.Footer)
+            Dim grid As New GridSection(_report.PageType, _clientInvoiceLine_ExportListCacheItem.Data, AbstractBorderType.HorizontalLines)
 
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ClientName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Client", width:=150)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.InvoiceLineTypeName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Invoice Line Type", width:=150)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ClientPriceRef, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Client Price Ref", width:=150)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ProcessedDate, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Right, "Processed Date", width:=90, format:="{0:dd MMM yyyy}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ClientName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Client", width:=150)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.InvoiceLineTypeName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Invoice Line Type", width:=150)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ClientPriceRef, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Client Price Ref", width:=150)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ProcessedDate, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Processed Date", width:=90, format:="{0:dd MMM yyyy}")
             ' vbCrLf splits the header text over two lines in the column heading.
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.HazardousBatteryConsignmentClientName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Hazardous Battery" & vbCrLf & "ConsignmentClient", width:=150)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.HazardousBatteryConsignmentClientName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Hazardous Battery" & vbCrLf & "ConsignmentClient", width:=150)
             ' This is the only summed column. "###,0.###" groups thousands, keeps at least one
             ' integer digit and trims trailing zeros, so 1234.5 shows as "1,234.5", 2 as "2" and 0
             ' as "0".
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ItemQty, ColumnType.Numeric, ColumnSummaryType.Sum, AlignmentH.Center, "Item Qty", width:=90, format:="{0:###,0.###}")
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.AssetTypeName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Asset Type", width:=90)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.AssetModelName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Model", width:=150)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.SmartMeterGroupName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Smart Meter Group", width:=90)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.HazardGroupName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Hazard Group", width:=90)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.AssetSerialNo, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Serial No", width:=90)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ServiceContractName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Service Contract", width:=150)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ServiceItemName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Service Step", width:=150)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.FailureCode, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Failure Code", width:=150)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ItemQty, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleCenter, "Item Qty", width:=90, format:="{0:###,0.###}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.AssetTypeName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Type", width:=90)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.AssetModelName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Model", width:=150)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.SmartMeterGroupName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Smart Meter Group", width:=90)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.HazardGroupName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Hazard Group", width:=90)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.AssetSerialNo, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Serial No", width:=90)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ServiceContractName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Service Contract", width:=150)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ServiceItemName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Service Step", width:=150)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.FailureCode, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Failure Code", width:=150)
             ' "f0" prints whole numbers with no grouping, so order 12345 shows as "12345" rather
             ' than "12,345". The dispatch and certificate columns below follow the same rule.
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.SalesOrderNo, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Center, "Consignment" & vbCrLf & "Order No", width:=60, format:="{0:f0}")
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ClientInvoiceGroupName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Invoice Group", width:=100)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.DispatchOrderNo, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Center, "Dispatch" & vbCrLf & "Order No", width:=60, format:="{0:f0}")
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.DispatchLoadNo, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Center, "Dispatch" & vbCrLf & "Load No", width:=60, format:="{0:f0}")
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.StocktakeRef, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Stocktake Ref", width:=90)
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.CertificateNo, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Center, "Destruction" & vbCrLf & "Certificate No", width:=60, format:="{0:f0}")
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.FromDate, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Right, "From Date", width:=90, format:="{0:dd MMM yyyy}")
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ToDate, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Right, "To Date", width:=90, format:="{0:dd MMM yyyy}")
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.CompositeStartDate, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Right, "Storage" & vbCrLf & "From Date", width:=90, format:="{0:dd MMM yyyy}")
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.CompositeEndDate, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Right, "Storage" & vbCrLf & "End Date", width:=90, format:="{0:dd MMM yyyy}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.SalesOrderNo, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Consignment" & vbCrLf & "Order No", width:=60, format:="{0:f0}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ClientInvoiceGroupName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Invoice Group", width:=100)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.DispatchOrderNo, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Dispatch" & vbCrLf & "Order No", width:=60, format:="{0:f0}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.DispatchLoadNo, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Dispatch" & vbCrLf & "Load No", width:=60, format:="{0:f0}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.StocktakeRef, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Stocktake Ref", width:=90)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.CertificateNo, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Destruction" & vbCrLf & "Certificate No", width:=60, format:="{0:f0}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.FromDate, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "From Date", width:=90, format:="{0:dd MMM yyyy}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ToDate, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "To Date", width:=90, format:="{0:dd MMM yyyy}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.CompositeStartDate, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Storage" & vbCrLf & "From Date", width:=90, format:="{0:dd MMM yyyy}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.CompositeEndDate, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Storage" & vbCrLf & "End Date", width:=90, format:="{0:dd MMM yyyy}")
             ' Unlike the reference numbers, the day count uses "n0", which groups digits, so 1500
             ' shows as "1,500" in cultures using a comma separator.
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.NoOfDays, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Center, "Storage" & vbCrLf & "No of Days", width:=60, format:="{0:n0}")
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.StockLocationName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Last Pallet", width:=150)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.NoOfDays, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Storage" & vbCrLf & "No of Days", width:=60, format:="{0:n0}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.StockLocationName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Last Pallet", width:=150)
             ' "HH" is the 24-hour clock, so afternoon times show as 13:00 to 23:59 with no AM/PM
             ' marker.
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ProcessedDateTime, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Right, "Processed Date/Time", width:=140, format:="{0:dd MMM yyyy HH:mm}")
-            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ClientInvoiceLineStatusName, ColumnType.Data, ColumnSummaryType.None, AlignmentH.Left, "Status", width:=150)
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ProcessedDateTime, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Processed Date/Time", width:=140, format:="{0:dd MMM yyyy HH:mm}")
+            grid.AddColumn(ClientInvoiceLine_ExportList.Fields.ClientInvoiceLineStatusName, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Status", width:=150)
 
             ' The grid is the report's only section. SpacerType.AfterSection adds spacing after
             ' it.
-            _report.AddSection(grid, SpacerType.AfterSection)
+            _report.AddSection(grid, SpacerType.Full)
         End Sub
 
 

@@ -79,31 +79,31 @@ Namespace Global.GALROREN.Common.Reports.ClientInvoiceLine_Summary.Excel
     End Function
 
     Private Sub ClientInvoiceLine_SummaryGrid()
-      Dim ralnoRoReportGridSection As New GridSection(_report.PageType, _clientInvoiceLine_SummaryCacheItem.Data, borderEnum:=AbstractBorderType.tableBorders, headerFontSize:=8, totalText:="Total")
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.CLIENTNAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Client", minimumWidth:=150)
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.INVOICELINETYPENAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Invoice Line Type", minimumWidth:=150)
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.INVOICEREF, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Statement Ref", minimumWidth:=90)
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.CLIENTPRICEREF, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Client Price Ref", minimumWidth:=150)
+      Dim ralnoRoReportGridSection As New GridSection(_report.PageType, _clientInvoiceLine_SummaryCacheItem.Data, borders:=AbstractBorderType.All, headerFontSize:=8, aggregateLeftHandSideText:="Total")
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.CLIENTNAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Client", width:=150)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.INVOICELINETYPENAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Invoice Line Type", width:=150)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.INVOICEREF, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Statement Ref", width:=90)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.CLIENTPRICEREF, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Client Price Ref", width:=150)
       ' The date is written as text through the format string: two-digit day, abbreviated month
       ' name in the current culture, then four-digit year.
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.PROCESSEDDATE, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Center, headerText:="Processed Date", format:="{0:dd MMM yyyy}", minimumWidth:=90)
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.HAZARDOUSBATTERYCONSIGNMENTCLIENTNAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Hazardous Battery Consignment Client", minimumWidth:=150)
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.ASSETTYPENAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Asset Type", minimumWidth:=90)
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.ASSETMODELNAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Model", minimumWidth:=150)
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.SMARTMETERGROUPNAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Smart Meter Group", minimumWidth:=90)
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.HAZARDGROUPNAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Hazard Group", minimumWidth:=90)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.PROCESSEDDATE, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleCenter, caption:="Processed Date", format:="{0:dd MMM yyyy}", width:=90)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.HAZARDOUSBATTERYCONSIGNMENTCLIENTNAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Hazardous Battery Consignment Client", width:=150)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.ASSETTYPENAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Asset Type", width:=90)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.ASSETMODELNAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Model", width:=150)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.SMARTMETERGROUPNAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Smart Meter Group", width:=90)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.HAZARDGROUPNAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Hazard Group", width:=90)
       ' c2 uses the current culture's currency symbol with two decimals.
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.CLIENTPRICE, ColumnType.Money, headerAlignmentH:=AlignmentH.Right, headerText:="Item Price", minimumWidth:=90, format:="{0:c2}")
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.CLIENTPRICE, ColumnType.MaskedColumn, headerAlignment:=AlignmentH.MiddleRight, caption:="Item Price", width:=90, format:="{0:c2}")
       ' p2 multiplies by 100, so the field must hold a fraction. For example, 0.125 shows as
       ' 12.50%, while 12.5 would show as 1,250.00%.
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.MARKUPPERCENT, ColumnType.Money, headerAlignmentH:=AlignmentH.Right, headerText:="Markup (%)", minimumWidth:=90, format:="{0:p2}")
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.MARKUPPERCENT, ColumnType.MaskedColumn, headerAlignment:=AlignmentH.MiddleRight, caption:="Markup (%)", width:=90, format:="{0:p2}")
       ' The format shows thousands separators and up to three decimals with no trailing zeros. For
       ' example, 1234.5 shows as 1,234.5, 2 as 2, and 0 as 0.
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.ITEMQTY, ColumnType.Money, columnSummaryType:=ColumnSummaryType.Sum, headerAlignmentH:=AlignmentH.Right, headerText:="Item Qty", minimumWidth:=90, format:="{0:###,0.###}")
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.TOTALPRICEEXCVAT, ColumnType.Money, columnSummaryType:=ColumnSummaryType.Sum, headerAlignmentH:=AlignmentH.Right, headerText:="Total Price", minimumWidth:=90, format:="{0:c2}")
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.CLIENTINVOICELINESTATUSNAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Status", minimumWidth:=150)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.ITEMQTY, ColumnType.MaskedColumn, columnSummaryType:=ColumnSummaryType.Sum, headerAlignment:=AlignmentH.MiddleRight, caption:="Item Qty", width:=90, format:="{0:###,0.###}")
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.TOTALPRICEEXCVAT, ColumnType.MaskedColumn, columnSummaryType:=ColumnSummaryType.Sum, headerAlignment:=AlignmentH.MiddleRight, caption:="Total Price", width:=90, format:="{0:c2}")
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceLine_Summary.Fields.CLIENTINVOICELINESTATUSNAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Status", width:=150)
 
-      _report.AddSection(ralnoRoReportGridSection, SpacerType.smallSpacer)
+      _report.AddSection(ralnoRoReportGridSection, SpacerType.Short)
     End Sub
 
   End Class

@@ -46,20 +46,20 @@ Namespace Global.GALROREN.Common.Reports.ClientInvoiceSummaryLine.Excel
     End Function
 
     Private Sub ClientInvoiceSummaryLineGrid()
-      Dim ralnoRoReportGridSection As New GridSection(_report.PageType, _clientInvoiceSummaryLineCacheItem.Data, borderEnum:=AbstractBorderType.tableBorders, headerFontSize:=8, totalText:="Total")
+      Dim ralnoRoReportGridSection As New GridSection(_report.PageType, _clientInvoiceSummaryLineCacheItem.Data, borders:=AbstractBorderType.All, headerFontSize:=8, aggregateLeftHandSideText:="Total")
       ' f0 shows the line number with no decimals, so 3 appears as 3 rather than 3.00.
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.INVOICELINENO, ColumnType.Money, headerAlignmentH:=AlignmentH.Right, headerText:="Line No", minimumWidth:=60, format:="{0:f0}")
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.INVOICELINETYPENAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Invoice Line Type", minimumWidth:=250)
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.ASSETTYPENAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Asset Type", minimumWidth:=120)
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.HAZARDOUSBATTERYCONSIGNMENTCLIENTNAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Consignment Client", minimumWidth:=200)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.INVOICELINENO, ColumnType.MaskedColumn, headerAlignment:=AlignmentH.MiddleRight, caption:="Line No", width:=60, format:="{0:f0}")
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.INVOICELINETYPENAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Invoice Line Type", width:=250)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.ASSETTYPENAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Asset Type", width:=120)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.HAZARDOUSBATTERYCONSIGNMENTCLIENTNAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Consignment Client", width:=200)
       ' Unlike the activity summary report, quantity here is not summed. Only total price feeds
       ' the "Total" row.
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.ITEMQTY, ColumnType.Money, headerAlignmentH:=AlignmentH.Right, headerText:="Item Qty", minimumWidth:=60, format:="{0:###,0.###}")
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.ITEMQTY, ColumnType.MaskedColumn, headerAlignment:=AlignmentH.MiddleRight, caption:="Item Qty", width:=60, format:="{0:###,0.###}")
       ' vbCrLf splits the header over two lines, "Total" above "Exc VAT".
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.TOTALPRICEEXCVAT, ColumnType.Money, columnSummaryType:=ColumnSummaryType.Sum, headerAlignmentH:=AlignmentH.Right, headerText:="Total" & vbCrLf & "Exc VAT", minimumWidth:=90, format:="{0:c2}")
-      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.CLIENTINVOICELINESTATUSNAME, ColumnType.Varchar, headerAlignmentH:=AlignmentH.Left, headerText:="Status", minimumWidth:=150)
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.TOTALPRICEEXCVAT, ColumnType.MaskedColumn, columnSummaryType:=ColumnSummaryType.Sum, headerAlignment:=AlignmentH.MiddleRight, caption:="Total" & vbCrLf & "Exc VAT", width:=90, format:="{0:c2}")
+      ralnoRoReportGridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine.Fields.CLIENTINVOICELINESTATUSNAME, ColumnType.TextColumn, headerAlignment:=AlignmentH.MiddleLeft, caption:="Status", width:=150)
 
-      _report.AddSection(ralnoRoReportGridSection, SpacerType.smallSpacer)
+      _report.AddSection(ralnoRoReportGridSection, SpacerType.Short)
     End Sub
 
   End Class

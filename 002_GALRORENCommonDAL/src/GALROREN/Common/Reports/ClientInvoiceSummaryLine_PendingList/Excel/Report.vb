@@ -59,22 +59,22 @@ Namespace Global.GALROREN.Common.Reports.ClientInvoiceSummaryLine_PendingList.Ex
     End Function
     
     Private Sub ClientInvoiceSummaryLine_PendingListGrid()
-      Dim gridSection As GridSection = New GridSection(_report.PageType, _clientInvoiceSummaryLine_PendingListCacheItem.Data, AbstractBorderType.RowBorder)
-      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.CLIENTNAME, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="Client", width:=150)
+      Dim gridSection As GridSection = New GridSection(_report.PageType, _clientInvoiceSummaryLine_PendingListCacheItem.Data, AbstractBorderType.HorizontalLines)
+      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.CLIENTNAME, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="Client", width:=150)
       ' "{0:f0}" shows the order number with no decimals and no grouping, so 12345 shows as
       ' "12345".
-      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.SALESORDERNO, ColumnType.Integer , alignment:=AlignmentH.Right , headerText:="Consignment" & vbNewLine & "Order No", width:=60 , format:="{0:f0}")
-      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.CLIENTINVOICEGROUPNAME, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="Invoice Group", width:=90)
-      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.INVOICELINETYPENAME, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="Invoice Line Type", width:=150)
-      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.ASSETTYPENAME, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="Asset Type", width:=90)
-      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.HAZARDOUSBATTERYCONSIGNMENTCLIENTNAME, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="Hazardous Battery" & vbNewLine & "Client", width:=150)
+      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.SALESORDERNO, ColumnType.MaskedColumn , alignment:=AlignmentH.MiddleRight , caption:="Consignment" & vbNewLine & "Order No", width:=60 , format:="{0:f0}")
+      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.CLIENTINVOICEGROUPNAME, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="Invoice Group", width:=90)
+      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.INVOICELINETYPENAME, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="Invoice Line Type", width:=150)
+      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.ASSETTYPENAME, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="Asset Type", width:=90)
+      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.HAZARDOUSBATTERYCONSIGNMENTCLIENTNAME, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="Hazardous Battery" & vbNewLine & "Client", width:=150)
       ' This format groups thousands and shows up to three decimals only when they are non-zero:
       ' 1234.5 shows as "1,234.5" and 2000 as "2,000".
-      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.ITEMQTY, ColumnType.Integer , alignment:=AlignmentH.Right , headerText:="Item" & vbNewLine & "Qty", width:=90 , format:="{0:###,0.###}")
+      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.ITEMQTY, ColumnType.MaskedColumn , alignment:=AlignmentH.MiddleRight , caption:="Item" & vbNewLine & "Qty", width:=90 , format:="{0:###,0.###}")
       ' "{0:c2}" uses the current culture's currency symbol and two decimals, so 1234.5 shows as
       ' 1,234.50 with that symbol.
-      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.TOTALPRICEEXCVAT, ColumnType.Integer , alignment:=AlignmentH.Right , headerText:="Total" & vbNewLine & "Exc VAT", width:=90 , format:="{0:c2}")
-      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.CLIENTINVOICELINESTATUSNAME, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="Status", width:=150)
+      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.TOTALPRICEEXCVAT, ColumnType.MaskedColumn , alignment:=AlignmentH.MiddleRight , caption:="Total" & vbNewLine & "Exc VAT", width:=90 , format:="{0:c2}")
+      gridSection.AddColumn(DAL.Silos.ClientInvoiceSummaryLine_PendingList.Fields.CLIENTINVOICELINESTATUSNAME, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="Status", width:=150)
       _report.AddSection(gridSection)
     End Sub
 

@@ -123,13 +123,13 @@ Public Class Report
         Dim sectionList As New Sections.ListSection(_report.PageType)
 
         ' create columns
-        Dim lsPCol1 As Sections.ListSectionColumn = sectionList.NewColumn(width:=130, fontSize:=_fontSize)
+        Dim lsPCol1 As Sections.ListSectionColumn = sectionList.NewColumn(dataWidth:=130, fontSize:=_fontSize)
 
         ' create items for column 1
-        lsPCol1.AddItem("Client:", value:=DataRowExtensions.Field(Of String)(_clientPrice_ListCacheItem.Data.Rows(0), ClientPrice_List.Fields.CLIENTNAME))
+        lsPCol1.AddItem("Client:", staticText:=DataRowExtensions.Field(Of String)(_clientPrice_ListCacheItem.Data.Rows(0), ClientPrice_List.Fields.CLIENTNAME))
         ' Uses the same date format as the file name, so the two always agree. The value is empty
         ' when _fromDate is Nothing.
-        lsPCol1.AddItem("Prices as At Date:", value:=String.Format("{0:dd/MM/yyyy}", _fromDate))
+        lsPCol1.AddItem("Prices as At Date:", staticText:=String.Format("{0:dd/MM/yyyy}", _fromDate))
 
         ' add section
         _report.AddSection(sectionList, SpacerType.None)
@@ -146,20 +146,20 @@ Public Class Report
             itemLimit:=Nothing,
             groupByTotals:=False,
             useGroupBackColours:=False,
-            groupByTotalRowLabel:="Total")
+            aggregateLeftHandSideText:="Total")
 
         With Section1
-            .AddColumn(ClientPrice_List.Fields.INVOICELINETYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Invoice Line Type", width:=150)
-            .AddColumn(ClientPrice_List.Fields.CLIENTPRICEREF, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Client Price Ref", width:=120)
-            .AddColumn(ClientPrice_List.Fields.ASSETTYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Asset Type", width:=90)
-            .AddColumn(ClientPrice_List.Fields.SMARTMETERGROUPNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Smart Metering" & vbNewLine & "Group", width:=90)
-            .AddColumn(ClientPrice_List.Fields.HAZARDGROUPNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Hazard Group", width:=90)
-            .AddColumn(ClientPrice_List.Fields.ASSETMODELNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Asset Model", width:=150)
-            .AddColumn(ClientPrice_List.Fields.CLIENTPRICE, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Centre, "Price", width:=90, dataFormatString:="{0:c2}")
+            .AddColumn(ClientPrice_List.Fields.INVOICELINETYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Invoice Line Type", width:=150)
+            .AddColumn(ClientPrice_List.Fields.CLIENTPRICEREF, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Client Price Ref", width:=120)
+            .AddColumn(ClientPrice_List.Fields.ASSETTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Type", width:=90)
+            .AddColumn(ClientPrice_List.Fields.SMARTMETERGROUPNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Smart Metering" & vbNewLine & "Group", width:=90)
+            .AddColumn(ClientPrice_List.Fields.HAZARDGROUPNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Hazard Group", width:=90)
+            .AddColumn(ClientPrice_List.Fields.ASSETMODELNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Model", width:=150)
+            .AddColumn(ClientPrice_List.Fields.CLIENTPRICE, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Price", width:=90, format:="{0:c2}")
             ' p2 multiplies by 100, so a stored 0.125 shows as 12.50 %. The field must therefore
             ' hold a fraction, not a percent figure.
-            .AddColumn(ClientPrice_List.Fields.MARKUPPERCENT, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Centre, "Markup (%)", width:=90, dataFormatString:="{0:p2}")
-            .AddColumn(ClientPrice_List.Fields.INVOICEPRICEBASISNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Pricing Description")
+            .AddColumn(ClientPrice_List.Fields.MARKUPPERCENT, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Markup (%)", width:=90, format:="{0:p2}")
+            .AddColumn(ClientPrice_List.Fields.INVOICEPRICEBASISNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Pricing Description")
         End With
 
         _report.AddSection(Section1, SpacerType.None)

@@ -53,12 +53,12 @@ Namespace Global.GALROREN.Common.Reports.ClientSIMIMEI.Excel
     End Function
 
     Private Sub ClientSIMIMEIGrid()
-      Dim gridSection As GridSection = New GridSection(_report.PageType, _clientSIMIMEICacheItem.Data, AbstractBorderType.RowBorder)
-      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI.Fields.CLIENTNAME, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="Client", width:=350)
-      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI.Fields.SIMIMEINO, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="SIM IMEI No", width:=350)
-      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI.Fields.ASSETSERIALNO, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="Used in" & vbNewLine & "Asset Serial No", width:=350)
+      Dim gridSection As GridSection = New GridSection(_report.PageType, _clientSIMIMEICacheItem.Data, AbstractBorderType.HorizontalLines)
+      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI.Fields.CLIENTNAME, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="Client", width:=350)
+      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI.Fields.SIMIMEINO, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="SIM IMEI No", width:=350)
+      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI.Fields.ASSETSERIALNO, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="Used in" & vbNewLine & "Asset Serial No", width:=350)
       ' Renders a two-digit day, abbreviated month name and four-digit year.
-      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI.Fields.USEDDATE, ColumnType.Text , alignment:=AlignmentH.Centre , headerText:="Used Date", width:=150 , format:="{0:dd MMM yyyy}")
+      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI.Fields.USEDDATE, ColumnType.TextColumn , alignment:=AlignmentH.MiddleCenter , caption:="Used Date", width:=150 , format:="{0:dd MMM yyyy}")
       _report.AddSection(gridSection)
     End Sub
 

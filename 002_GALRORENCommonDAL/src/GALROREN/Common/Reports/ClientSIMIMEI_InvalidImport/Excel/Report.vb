@@ -43,11 +43,11 @@ Namespace Global.GALROREN.Common.Reports.ClientSIMIMEI_InvalidImport.Excel
     End Function
 
     Private Sub ClientSIMIMEI_InvalidImportGrid()
-      Dim gridSection As GridSection = New GridSection(_report.PageType, _clientSIMIMEI_InvalidImportCacheItem.Data, AbstractBorderType.RowBorder)
+      Dim gridSection As GridSection = New GridSection(_report.PageType, _clientSIMIMEI_InvalidImportCacheItem.Data, AbstractBorderType.HorizontalLines)
       ' "{0:f0}" prints the row number as a whole number with no grouping, for example 1203.
-      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI_InvalidImport.Fields.ROWNO, ColumnType.Integer , alignment:=AlignmentH.Right , headerText:="Excel" & vbNewLine & "Row No", width:=60 , format:="{0:f0}")
-      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI_InvalidImport.Fields.SIMIMEINO, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="SIM IMEI No", width:=200)
-      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI_InvalidImport.Fields.ERRORMESSAGE, ColumnType.Text , alignment:=AlignmentH.Left , headerText:="Error Message", width:=450)
+      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI_InvalidImport.Fields.ROWNO, ColumnType.MaskedColumn , alignment:=AlignmentH.MiddleRight , caption:="Excel" & vbNewLine & "Row No", width:=60 , format:="{0:f0}")
+      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI_InvalidImport.Fields.SIMIMEINO, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="SIM IMEI No", width:=200)
+      gridSection.AddColumn(DAL.Silos.ClientSIMIMEI_InvalidImport.Fields.ERRORMESSAGE, ColumnType.TextColumn , alignment:=AlignmentH.MiddleLeft , caption:="Error Message", width:=450)
       _report.AddSection(gridSection)
     End Sub
 

@@ -30,7 +30,7 @@ Namespace Global.GALROREN.Common.Reports.ConveyorAsset.Excel
         Private ReadOnly _conveyorAsset_ListCacheItem As CacheItem
 
         'setup the document filename
-        Public ReadOnly Property DocumentFileName As String = "Re-Sort API Calls Report"
+        Public ReadOnly Property DocumentFileName As String = "Re-Sort API Calls Report" Implements IReport.DocumentFileName
 
         ''' <summary>
         ''' Loads the data here rather than in GenerateReport, so a failed load surfaces when the
@@ -81,38 +81,38 @@ Namespace Global.GALROREN.Common.Reports.ConveyorAsset.Excel
 
             ' Add Columns
 
-            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.ADDEDDATETIME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Center,
+            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.ADDEDDATETIME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter,
                 "API Call" & vbCrLf & "Date/Time", "", Nothing, 140, Nothing, Nothing, "{0:dd MMM yyyy HH:mm}",
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.UNIQUEIDENTIFIER, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.UNIQUEIDENTIFIER, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Unique" & vbCrLf & "Identifier", "", Nothing, 90, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             ' vbCrLf splits the header over two lines, which keeps the 90-wide column narrow.
-            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.MODENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.MODENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Conveyor" & vbCrLf & "Mode", "", Nothing, 90, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.ASSETSERIALNO, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Serial No", "", Nothing, 90, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.SHORTERRORMESSAGE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.SHORTERRORMESSAGE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Error" & vbCrLf & "Message", "", Nothing, 150, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.SHORTWARNINGMESSAGE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.SHORTWARNINGMESSAGE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Warning" & vbCrLf & "Message", "", Nothing, 150, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             ' The lane number is right-aligned and uses the "f0" format, so 12 shows as "12" with
             ' no decimals.
-            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.LANENO, ColumnType.Integer, ColumnSummaryType.None, AlignmentH.Right,
+            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.LANENO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleRight,
                 "Conveyor" & vbCrLf & "Lane", "", Nothing, 90, Nothing, Nothing, "{0:f0}",
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.CONVEYORSTATUSNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridConveyorAsset_List.AddColumn(ConveyorAsset_List.Fields.CONVEYORSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Status", "", Nothing, 150, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 

@@ -30,7 +30,7 @@ Namespace Global.GALROREN.Common.Reports.DBUser.Excel
         Private ReadOnly _dBUser_ListCacheItem As CacheItem
 
         'setup the document filename
-        Public ReadOnly Property DocumentFileName As String = "Users Report"
+        Public ReadOnly Property DocumentFileName As String = "Users Report" Implements IReport.DocumentFileName
 
         ''' <summary>
         ''' The data is loaded during construction, so a load failure throws here and no instance is
@@ -84,76 +84,76 @@ Namespace Global.GALROREN.Common.Reports.DBUser.Excel
 
             ' Add Columns
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.USERNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.USERNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Username", "", Nothing, 120, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.DISPLAYNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.DISPLAYNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Display Name", "", Nothing, 130, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.USERINITIALS, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.USERINITIALS, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Initials", "", Nothing, 60, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.USERROLENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.USERROLENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "User Role", "", Nothing, 100, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.CLIENTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.CLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Client", "", Nothing, 200, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.EMAILADDRESS, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.EMAILADDRESS, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Email Address", "", Nothing, 250, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.OFFICEPHONE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.OFFICEPHONE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Office Phone", "", Nothing, 100, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.DEFAULTLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.DEFAULTLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Default" & vbCrLf & "Location", "", Nothing, 120, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             ' Boolean columns are centred and mostly 60 to 90 wide, enough for a yes/no value
             ' under a two-line header.
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISUSECASE4AUTHORISED, ColumnType.Boolean, ColumnSummaryType.None, AlignmentH.Center,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISUSECASE4AUTHORISED, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter,
                 "Use Case 4" & vbCrLf & "Authorised?", "", Nothing, 90, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISAUTOCOLLAPSEFILTERPANEL, ColumnType.Boolean, ColumnSummaryType.None, AlignmentH.Center,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISAUTOCOLLAPSEFILTERPANEL, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter,
                 "Auto-Collapse" & vbCrLf & "Filter Panel?", "", Nothing, 90, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISAUTOCOLLAPSELEFTMENU, ColumnType.Boolean, ColumnSummaryType.None, AlignmentH.Center,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISAUTOCOLLAPSELEFTMENU, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter,
                 "Auto-Collapse" & vbCrLf & "Menu?", "", Nothing, 90, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISWEBUSER, ColumnType.Boolean, ColumnSummaryType.None, AlignmentH.Center,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISWEBUSER, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter,
                 "Web" & vbCrLf & "User?", "", Nothing, 60, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.ADDEDTEXT, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.ADDEDTEXT, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Added By", "", Nothing, 90, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISALLLOCKED, ColumnType.Boolean, ColumnSummaryType.None, AlignmentH.Center,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISALLLOCKED, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter,
                 "Locked?", "", Nothing, 60, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISTESTSYSTEMUSER, ColumnType.Boolean, ColumnSummaryType.None, AlignmentH.Center,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.ISTESTSYSTEMUSER, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter,
                 "Test System User?", "", Nothing, 60, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             ' The pattern gives a two-digit day, abbreviated month name, four-digit year and
             ' 24-hour time, because HH is used rather than hh.
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.LASTLOGINDATETIME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Center,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.LASTLOGINDATETIME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter,
                 "Last Login" & vbCrLf & "Date/Time", "", Nothing, 140, Nothing, Nothing, "{0:dd MMM yyyy HH:mm}",
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _gridDBUser_List.AddColumn(DBUser_List.Fields.USERSTATUSNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left,
+            _gridDBUser_List.AddColumn(DBUser_List.Fields.USERSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft,
                 "Status", "", Nothing, 150, Nothing, Nothing, Nothing,
                 False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 

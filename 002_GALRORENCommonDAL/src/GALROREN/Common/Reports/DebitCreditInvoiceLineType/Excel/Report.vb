@@ -48,16 +48,16 @@ Namespace Global.GALROREN.Common.Reports.DebitCreditInvoiceLineType.Excel
 
 		'	debitcreditinvoicelinetype_list
 		Private Sub DebitCreditInvoiceLineType_ListGrid()
-			Dim _debitCreditInvoiceLineType_ListGrid As New GridSection(_report.PageType, _debitCreditInvoiceLineType_ListCacheItem.Data, AbstractBorderType.All, False, reportFontSize:=8)
-			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.INVOICETYPENAME, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Invoice Type", width:=90)
-			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.LINETYPENAME, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Line Type", width:=150)
-			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.ISNCRREFREQ, ColumnType.Boolean, ColumnSummaryType.None, alignment:=AlignmentH.Center, headerTitle:="NCR Ref Req?", width:=60) 'isncrrefreq
+			Dim _debitCreditInvoiceLineType_ListGrid As New GridSection(_report.PageType, _debitCreditInvoiceLineType_ListCacheItem.Data, AbstractBorderType.All, False, fontSize:=8)
+			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.INVOICETYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Invoice Type", width:=90)
+			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.LINETYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Line Type", width:=150)
+			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.ISNCRREFREQ, ColumnType.CheckboxColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleCenter, caption:="NCR Ref Req?", width:=60) 'isncrrefreq
 
-			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.NOMINALCODE, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Nominal Code", width:=90)
-			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.LASTUPDATEDBYUSERINITALS, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Last Updated By", width:=90)
+			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.NOMINALCODE, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Nominal Code", width:=90)
+			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.LASTUPDATEDBYUSERINITALS, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Last Updated By", width:=90)
 			' vbCrLf splits the header over two lines. The format asks for the day, short month
 			' name, year and 24-hour time.
-			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.LASTUPDATEDDATETIME, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Center, headerTitle:="Last Updated" & vbCrLf & "Date/Time", format:="{0:dd MMM yyyy HH:mm}", width:=120)
+			_debitCreditInvoiceLineType_ListGrid.AddColumn(DebitCreditInvoiceLineType_List.Fields.LASTUPDATEDDATETIME, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleCenter, caption:="Last Updated" & vbCrLf & "Date/Time", format:="{0:dd MMM yyyy HH:mm}", width:=120)
 
 			_report.AddSection(_debitCreditInvoiceLineType_ListGrid)
 		End Sub

@@ -42,13 +42,13 @@ Namespace Global.GALROREN.Common.Reports.DestructionApproval_InvalidImport.Excel
 
 		'	destructionapproval_in
 		Private Sub DestructionApproval_InvalidImportGrid()
-			Dim _destructionApproval_InvalidImportGrid As New GridSection(_report.PageType, _destructionApproval_InvalidImportCacheItem.Data, AbstractBorderType.All, False, reportFontSize:=8)
+			Dim _destructionApproval_InvalidImportGrid As New GridSection(_report.PageType, _destructionApproval_InvalidImportCacheItem.Data, AbstractBorderType.All, False, fontSize:=8)
 			' This is fully qualified because, inside this namespace, the bare name
 			' DestructionApproval_InvalidImport resolves to the enclosing report namespace, not
 			' the silo. f0 prints whole numbers with no separators, so row 1234 shows as "1234".
-			_destructionApproval_InvalidImportGrid.AddColumn(DAL.Silos.DestructionApproval_InvalidImport.Fields.ROWNO, ColumnType.Integer, ColumnSummaryType.None, alignment:=AlignmentH.Right, headerTitle:="Excel" & vbCrLf & "Row No", format:="{0:f0}", width:=60) ' rowno
-			_destructionApproval_InvalidImportGrid.AddColumn(DAL.Silos.DestructionApproval_InvalidImport.Fields.ASSETSERIALNO, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Serial No", width:=120) ' serialno
-			_destructionApproval_InvalidImportGrid.AddColumn(DAL.Silos.DestructionApproval_InvalidImport.Fields.ERRORMESSAGE, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Error Message", width:=450) ' errormessage
+			_destructionApproval_InvalidImportGrid.AddColumn(DAL.Silos.DestructionApproval_InvalidImport.Fields.ROWNO, ColumnType.MaskedColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleRight, caption:="Excel" & vbCrLf & "Row No", format:="{0:f0}", width:=60) ' rowno
+			_destructionApproval_InvalidImportGrid.AddColumn(DAL.Silos.DestructionApproval_InvalidImport.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Serial No", width:=120) ' serialno
+			_destructionApproval_InvalidImportGrid.AddColumn(DAL.Silos.DestructionApproval_InvalidImport.Fields.ERRORMESSAGE, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Error Message", width:=450) ' errormessage
 
 			_report.AddSection(_destructionApproval_InvalidImportGrid)
 		End Sub

@@ -88,10 +88,10 @@ Namespace Global.GALROREN.Common.Reports.DestructionCertificate.Custom
             ' the number on unsigned certificates.
             If Me._isUnsigned Then
                 Me._report.AddTextSection("DRAFT",
-                                          horizontalAlignment:=AlignmentH.Middle,
-                                          fontSizeAbsolute:=36,
-                                          fontColorOverride:=Drawing.Color.Red,
-                                          spacerType:=SpacerType.Medium)
+                                          alignment:=AlignmentH.MiddleCenter,
+                                          fontSize:=36,
+                                          fontColour:=Drawing.Color.Red,
+                                          spacerType:=SpacerType.Full)
             End If
 
             ' Every section uses the same column arguments. Change them together to keep the
@@ -127,11 +127,11 @@ Namespace Global.GALROREN.Common.Reports.DestructionCertificate.Custom
                 .AddItem("Weight (kg):", DAL.Silos.DestructionCertificate.Fields.WEIGHTTEXT)
                 ' These items are fixed text on every certificate and are not read from the
                 ' record.
-                .AddItem("Boxes viewed prior to destruction?:", textValue:="Yes")
+                .AddItem("Boxes viewed prior to destruction?:", staticText:="Yes")
                 .AddItem("Client Rep Name:", DAL.Silos.DestructionCertificate.Fields.WEEECONTACTNAME)
                 .AddItem("Position Held:", DAL.Silos.DestructionCertificate.Fields.WEEECONTACTPOSITION)
-                .AddItem("Delivery Date:", textValue:="See attached")
-                .AddItem("Additional Information:", textValue:="Serial numbers as attached")
+                .AddItem("Delivery Date:", staticText:="See attached")
+                .AddItem("Additional Information:", staticText:="Serial numbers as attached")
             End With
 
             Me._report.AddSection(destructionDetails)
@@ -143,10 +143,10 @@ Namespace Global.GALROREN.Common.Reports.DestructionCertificate.Custom
             destructionDetails.AddHeader("Section C - Destruction Information")
 
             With destructionDetails.NewColumn(200, Nothing, 0, 30)
-                .AddItem("Company Name:", textValue:="Example Waste Company Limited")
+                .AddItem("Company Name:", staticText:="Example Waste Company Limited")
                 ' The same config field feeds the header's left text, so the page header and this
                 ' address always match.
-                .AddItem("Address:", textValue:=Me._configCacheItem.Data.Rows(0).Field(Of String)(DAL.Silos.Config.Fields.DESTRUCTIONCERTIFICATEADDRESSTEXT))
+                .AddItem("Address:", staticText:=Me._configCacheItem.Data.Rows(0).Field(Of String)(DAL.Silos.Config.Fields.DESTRUCTIONCERTIFICATEADDRESSTEXT))
                 ' The label gains "WEEE " under the same ISWEEE rule as the title.
                 .AddItem(If(Me._isWEEE, "WEEE ", "") & "Permit Number:", DAL.Silos.DestructionCertificate.Fields.PERMITNO)
             End With
@@ -160,22 +160,22 @@ Namespace Global.GALROREN.Common.Reports.DestructionCertificate.Custom
 
             With secureDestruction.NewColumn(200, Nothing, 0, 30)
                 .AddItem("Supervisor Name:", DAL.Silos.DestructionCertificate.Fields.SIGNEDBYUSERDISPLAYNAME)
-                .AddItem("Secure Destruction Date:", DAL.Silos.DestructionCertificate.Fields.DESTROYEDDATE, stringFormat:="{0:dd/MM/yyyy}")
+                .AddItem("Secure Destruction Date:", DAL.Silos.DestructionCertificate.Fields.DESTROYEDDATE, format:="{0:dd/MM/yyyy}")
                 ' This label has no value. The signature image added after this section sits
                 ' beneath it.
                 .AddItem("Signature:")
             End With
 
             ' The small spacer separates the list from the signature image.
-            Me._report.AddSection(secureDestruction, SpacerType.Small)
+            Me._report.AddSection(secureDestruction, SpacerType.Short)
             If Not Me._isUnsigned Then
-                Me._report.AddImage(Me._signatureImage, Nothing, AlignmentH.Left, 1, New Nullable(Of Integer)(200), Nothing, 200)
+                Me._report.AddImage(Me._signatureImage, Nothing, AlignmentH.MiddleLeft, 1, New Nullable(Of Integer)(200), Nothing, 200)
             End If
 
             ' The document control text always comes last, after the signature when there is one.
             Me._report.AddVerticalSpacerSection(5)
             Me._report.AddTextSection(Me._documentControlText,
-                                      horizontalAlignment:=AlignmentH.Left)
+                                      alignment:=AlignmentH.MiddleLeft)
         End Sub
 
     End Class

@@ -62,24 +62,24 @@ Namespace Global.GALROREN.Common.Reports.DispatchLoad.Excel
 		'	dispatchload_list
 		Private Sub DispatchLoad_ListGrid()
 			' The twelve column widths below add up to 1260.
-			Dim _dispatchLoad_ListGrid As New GridSection(_report.PageType, _dispatchLoad_ListCacheItem.Data, AbstractBorderType.All, False, reportFontSize:=8)
+			Dim _dispatchLoad_ListGrid As New GridSection(_report.PageType, _dispatchLoad_ListCacheItem.Data, AbstractBorderType.All, False, fontSize:=8)
 			' This shows the string DISPATCHLOADNOTEXT, while the filter takes the integer
 			' DispatchLoadNo.
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHLOADNOTEXT, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Dispatch Load Ref", width:=90) 'dispatchloadno
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.LOADTYPENAME, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Load Type", width:=90) 'loadtypename
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHLOADNOTEXT, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Dispatch Load Ref", width:=90) 'dispatchloadno
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.LOADTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Load Type", width:=90) 'loadtypename
 			' The date has no time part: only the day, short month name and year.
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHDATE, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Center, headerTitle:="Dispatch Date", format:="{0:dd MMM yyyy}", width:=90) 'dispatchdate
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.HAULIERNAME, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Haulier", width:=150) 'haliername
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.HAULIERBOOKINGREF, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Hauiler Booking Ref", width:=90) 'hauierbookingref
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DRIVERNAME, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Driver", width:=150)
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.VEHICLEREG, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Vehicle Reg", width:=90) 'vehiclereg
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.ISCHARGEABLE, ColumnType.Boolean, ColumnSummaryType.None, alignment:=AlignmentH.Center, headerTitle:="Transport" & vbCrLf & "Chargeable?", width:=60) 'ischargeable
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHDATE, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleCenter, caption:="Dispatch Date", format:="{0:dd MMM yyyy}", width:=90) 'dispatchdate
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.HAULIERNAME, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Haulier", width:=150) 'haliername
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.HAULIERBOOKINGREF, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Hauiler Booking Ref", width:=90) 'hauierbookingref
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DRIVERNAME, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Driver", width:=150)
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.VEHICLEREG, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Vehicle Reg", width:=90) 'vehiclereg
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.ISCHARGEABLE, ColumnType.CheckboxColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleCenter, caption:="Transport" & vbCrLf & "Chargeable?", width:=60) 'ischargeable
 			' n0 adds group separators and no decimals, so 1234 pallets shows as "1,234" under an
 			' English culture.
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHPALLETCOUNT, ColumnType.Integer, ColumnSummaryType.None, alignment:=AlignmentH.Right, headerTitle:="No Of" & vbCrLf & "Dispatch Pallets", format:="{0:n0}", width:=60) 'dispatch pallet count
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHTOCLIENTNAMETEXT, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Dispatch To Client", width:=150) 'dispatchtoclientnametext
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHTOSHORTADDRESS, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Dispatch Address", width:=150) 'dispatchtoaddress
-			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHLOADSTATUSNAME, ColumnType.String, ColumnSummaryType.None, alignment:=AlignmentH.Left, headerTitle:="Status", width:=90) 'dispatchloadstatusname
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHPALLETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleRight, caption:="No Of" & vbCrLf & "Dispatch Pallets", format:="{0:n0}", width:=60) 'dispatch pallet count
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHTOCLIENTNAMETEXT, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Dispatch To Client", width:=150) 'dispatchtoclientnametext
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHTOSHORTADDRESS, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Dispatch Address", width:=150) 'dispatchtoaddress
+			_dispatchLoad_ListGrid.AddColumn(DispatchLoad_List.Fields.DISPATCHLOADSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, alignment:=AlignmentH.MiddleLeft, caption:="Status", width:=90) 'dispatchloadstatusname
 
 			_report.AddSection(_dispatchLoad_ListGrid)
 		End Sub

@@ -41,27 +41,27 @@ Namespace Global.GALROREN.Common.Reports.DispatchLoad_Asset.Excel
 			With grid
 				' Columns appear left to right in the order they are added, so reordering these
 				' calls reorders the sheet.
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.ASSETSERIALNO, ColumnType.Text, ColumnSummaryType.None, , "Serial No", , , 90)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.LOCATIONNAME, ColumnType.Text, ColumnSummaryType.None, , "Location", , , 150)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.Text, ColumnSummaryType.None, , "Stock" & vbCrLf & "Location", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, , "Serial No", , , 90)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.LOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Location", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Stock" & vbCrLf & "Location", , , 150)
 				' vbCrLf splits a header over two lines. The "&" inside the quotes is literal
 				' header text, not concatenation.
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.DISPATCHLAYERSTOCKLOCATIONFULLNAME, ColumnType.Text, ColumnSummaryType.None, , "Dispatch Pallet" & vbCrLf & "Ref & Layer", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.DISPATCHLAYERSTOCKLOCATIONFULLNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Dispatch Pallet" & vbCrLf & "Ref & Layer", , , 150)
 				' "f0" shows the order number with no group separators, for example 12345 rather
 				' than 12,345.
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.DISPATCHORDERNO, ColumnType.IntegerNumber, ColumnSummaryType.None, AlignmentH.Right, "Dispatch" & vbCrLf & "Order No", , , 60, , , "{0:f0}")
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.DISPATCHTOCLIENTNAME, ColumnType.Text, ColumnSummaryType.None, , "Dispatch To Client", , , 150)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.CONSIGNMENTCLIENTNAME, ColumnType.Text, ColumnSummaryType.None, , "Consignment Client", , , 150)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.OWNERCLIENTNAME, ColumnType.Text, ColumnSummaryType.None, , "Owner", , , 150)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.ASSETTYPENAME, ColumnType.Text, ColumnSummaryType.None, , "Asset Type", , , 90)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.ASSETMODELNAME, ColumnType.Text, ColumnSummaryType.None, , "Model", , , 150)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.MODELGROUPNAME, ColumnType.Text, ColumnSummaryType.None, , "Model Group", , , 150)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.RETURNREASONNAME, ColumnType.Text, ColumnSummaryType.None, , "Return" & vbCrLf & "Reason", , , 160)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.CRITICALFAILURECATEGORYNAME, ColumnType.Text, ColumnSummaryType.None, , "Failure Category", , , 150)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.ASSETSTATUSNAME, ColumnType.Text, ColumnSummaryType.None, , "Asset" & vbCrLf & "Status", , , 150)
-				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.DISPATCHAPPROVEDSTATUSNAME, ColumnType.Text, ColumnSummaryType.None, , "Dispatch" & vbCrLf & "Status", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.DISPATCHORDERNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Dispatch" & vbCrLf & "Order No", , , 60, , , "{0:f0}")
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.DISPATCHTOCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Dispatch To Client", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.CONSIGNMENTCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Consignment Client", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.OWNERCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Owner", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.ASSETTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Asset Type", , , 90)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.ASSETMODELNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Model", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.MODELGROUPNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Model Group", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.RETURNREASONNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Return" & vbCrLf & "Reason", , , 160)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.CRITICALFAILURECATEGORYNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Failure Category", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.ASSETSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Asset" & vbCrLf & "Status", , , 150)
+				.AddColumn(SalesOrderLine_ByDispatchLoadID.Fields.DISPATCHAPPROVEDSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Dispatch" & vbCrLf & "Status", , , 150)
 
-				_report.AddSection(CType(grid, IReportSection), SpacerType.Standard)
+				_report.AddSection(CType(grid, IReportSection), SpacerType.Full)
 			End With
 		End Sub
 	End Class

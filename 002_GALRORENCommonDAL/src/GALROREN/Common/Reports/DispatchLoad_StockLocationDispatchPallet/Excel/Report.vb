@@ -38,21 +38,21 @@ Namespace Global.GALROREN.Common.Reports.DispatchLoad_StockLocationDispatchPalle
 			Dim grid As New GridSection(_report.PageType, _stockLocation_DispatchPalletListCacheItem.Data, AbstractBorderType.All, False, 8)
 			With grid
 				' Columns appear in the order they are added.
-				.AddColumn(StockLocation_DispatchPalletList.Fields.DISPATCHPALLETSTOCKLOCATIONNAME, ColumnType.Text, ColumnSummaryType.None, , "Dispatch Pallet Ref", , , 150)
+				.AddColumn(StockLocation_DispatchPalletList.Fields.DISPATCHPALLETSTOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Dispatch Pallet Ref", , , 150)
 				' "f0" prints the order number without group separators, so 12345 stays 12345,
 				' unlike the "n0" counts, which can show 12,345.
-				.AddColumn(StockLocation_DispatchPalletList.Fields.DISPATCHORDERNO, ColumnType.IntegerNumber, ColumnSummaryType.None, AlignmentH.Right, "Dispatch" & vbCrLf & "Order No", , , 60, , , "{0:f0}")
-				.AddColumn(StockLocation_DispatchPalletList.Fields.LOCATIONNAME, ColumnType.Text, ColumnSummaryType.None, , "Location", , , 150)
-				.AddColumn(StockLocation_DispatchPalletList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.Text, ColumnSummaryType.None, , "Stock Location", , , 150)
-				.AddColumn(StockLocation_DispatchPalletList.Fields.CONSIGNMENTCLIENTNAME, ColumnType.Text, ColumnSummaryType.None, , "Consignment" & vbCrLf & "Client", , , 150)
-				.AddColumn(StockLocation_DispatchPalletList.Fields.DISPATCHTOCLIENTNAME, ColumnType.Text, ColumnSummaryType.None, , "Dispatch To" & vbCrLf & "Client", , , 150)
-				.AddColumn(StockLocation_DispatchPalletList.Fields.DISPATCHTOSHORTADDRESS, ColumnType.Text, ColumnSummaryType.None, , "Dispatch Address", , , 150)
+				.AddColumn(StockLocation_DispatchPalletList.Fields.DISPATCHORDERNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Dispatch" & vbCrLf & "Order No", , , 60, , , "{0:f0}")
+				.AddColumn(StockLocation_DispatchPalletList.Fields.LOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Location", , , 150)
+				.AddColumn(StockLocation_DispatchPalletList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Stock Location", , , 150)
+				.AddColumn(StockLocation_DispatchPalletList.Fields.CONSIGNMENTCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Consignment" & vbCrLf & "Client", , , 150)
+				.AddColumn(StockLocation_DispatchPalletList.Fields.DISPATCHTOCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Dispatch To" & vbCrLf & "Client", , , 150)
+				.AddColumn(StockLocation_DispatchPalletList.Fields.DISPATCHTOSHORTADDRESS, ColumnType.TextColumn, ColumnSummaryType.None, , "Dispatch Address", , , 150)
 				' Only the asset count is totalled. Layer counts are not summed.
-				.AddColumn(StockLocation_DispatchPalletList.Fields.SALESORDERLINE_ISINSTOCKCOUNT, ColumnType.IntegerNumber, ColumnSummaryType.Sum, AlignmentH.Right, "No of Assets", , , 60, , , "{0:n0}")
-				.AddColumn(StockLocation_DispatchPalletList.Fields.LAYERCOUNT, ColumnType.IntegerNumber, ColumnSummaryType.None, AlignmentH.Right, "No of Layers", , , 60, , , "{0:n0}")
-				.AddColumn(StockLocation_DispatchPalletList.Fields.STOCKLOCATIONSTATUSNAME, ColumnType.Text, ColumnSummaryType.None, , "Status", , , 150)
+				.AddColumn(StockLocation_DispatchPalletList.Fields.SALESORDERLINE_ISINSTOCKCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of Assets", , , 60, , , "{0:n0}")
+				.AddColumn(StockLocation_DispatchPalletList.Fields.LAYERCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "No of Layers", , , 60, , , "{0:n0}")
+				.AddColumn(StockLocation_DispatchPalletList.Fields.STOCKLOCATIONSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, , "Status", , , 150)
 
-				_report.AddSection(CType(grid, IReportSection), SpacerType.Standard)
+				_report.AddSection(CType(grid, IReportSection), SpacerType.Full)
 			End With
 		End Sub
 	End Class

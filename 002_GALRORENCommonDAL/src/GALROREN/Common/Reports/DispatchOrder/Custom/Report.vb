@@ -52,7 +52,7 @@ Namespace Global.GALROREN.Common.Reports.DispatchOrder.Custom
         Public Function GenerateReport() As RalnoRoReport Implements IReport.GenerateReport
             ' A new report is created on each call, so calling again does not stack duplicate
             ' sections.
-            _report = New RalnoRoReport(pageType:=PageTypes.A4_Portrait, rows:=_dispatchOrderCacheItem.Data)
+            _report = New RalnoRoReport(pageType:=PageTypes.A4_Portrait, mainDataSource:=_dispatchOrderCacheItem.Data)
 
             ' The section methods all use _report, so they must run after it is created; this call
             ' order is the order the sections are added.
@@ -64,32 +64,32 @@ Namespace Global.GALROREN.Common.Reports.DispatchOrder.Custom
         End Function
 
         Private Sub HeaderFooterSection()
-            _report.AddHeaderSection(sectionItem:=CustomCommon.StandardHeader(reportTitle:=_reportTitle))
-            _report.AddFooterSection(sectionItem:=Common.GenericFooter())
+            _report.AddHeaderSection(headerProperties:=CustomCommon.StandardHeader(titleText:=_reportTitle))
+            _report.AddFooterSection(footerProperties:=Common.GenericFooter())
         End Sub
 
         Private Sub DispatchOrder_DetailsSection()
-            With New ListSection(pageType:=_report.PageType, rows:=_dispatchOrderCacheItem.Data, cellFontSize:=8)
-                With .NewColumn(columnWidth:=120, titleWidth:=0, topOffset:=30)
+            With New ListSection(pageType:=_report.PageType, dataSource:=_dispatchOrderCacheItem.Data, fontSize:=8)
+                With .NewColumn(dataWidth:=120, captionWidth:=0, topOffset:=30)
                     .AddItem("Consignment Client:", GALROREN.Common.DAL.Silos.DispatchOrder.Fields.CONSIGNMENTCLIENTNAME, Nothing, Nothing, "{0:dd MMM yyyy}")
-                    .AddItem(title:="Dispatch to Client:", fieldName:=GALROREN.Common.DAL.Silos.DispatchOrder.Fields.DISPATCHTOCLIENTNAME)
-                    .AddItem(title:="Dispatch to Address:", fieldName:=GALROREN.Common.DAL.Silos.DispatchOrder.Fields.DISPATCHTOFULLADDRESS)
-                    .AddItem(title:="Dispatch Order No:", fieldName:=GALROREN.Common.DAL.Silos.DispatchOrder.Fields.DISPATCHORDERNOTEXT)
+                    .AddItem(caption:="Dispatch to Client:", field:=GALROREN.Common.DAL.Silos.DispatchOrder.Fields.DISPATCHTOCLIENTNAME)
+                    .AddItem(caption:="Dispatch to Address:", field:=GALROREN.Common.DAL.Silos.DispatchOrder.Fields.DISPATCHTOFULLADDRESS)
+                    .AddItem(caption:="Dispatch Order No:", field:=GALROREN.Common.DAL.Silos.DispatchOrder.Fields.DISPATCHORDERNOTEXT)
                 End With
 
-                _report.AddSection(sectionItem:= .ToSection(), spacerType:=SpacerType.Generic_Single)
+                _report.AddSection(sectionItem:= .ToSection(), spacerType:=SpacerType.Full)
             End With
         End Sub
 
         Private Sub SalesOrderLine_ByDispatchOrderIDGrid()
-            With New GridSection(pageType:=_report.PageType, rows:=_salesOrderLine_ByDispatchOrderIDCacheItem.Data, cellFontSize:=8)
+            With New GridSection(pageType:=_report.PageType, dataSource:=_salesOrderLine_ByDispatchOrderIDCacheItem.Data, fontSize:=8)
 
-                .AddColumn(fieldName:=SalesOrderLine_ByDispatchOrderID.Fields.ASSETSERIALNO, columnType:=ColumnType.Text, title:="Serial No", width:=120)
-                .AddColumn(fieldName:=SalesOrderLine_ByDispatchOrderID.Fields.ASSETTYPENAME, columnType:=ColumnType.Text, title:="Asset Type")
-                .AddColumn(fieldName:=SalesOrderLine_ByDispatchOrderID.Fields.ASSETMODELNAME, columnType:=ColumnType.Text, title:="Model")
-                .AddColumn(fieldName:=SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHLAYERSTOCKLOCATIONFULLNAME, columnType:=ColumnType.Text, title:="Dispatch Pallet")
+                .AddColumn(field:=SalesOrderLine_ByDispatchOrderID.Fields.ASSETSERIALNO, columnType:=ColumnType.TextColumn, caption:="Serial No", width:=120)
+                .AddColumn(field:=SalesOrderLine_ByDispatchOrderID.Fields.ASSETTYPENAME, columnType:=ColumnType.TextColumn, caption:="Asset Type")
+                .AddColumn(field:=SalesOrderLine_ByDispatchOrderID.Fields.ASSETMODELNAME, columnType:=ColumnType.TextColumn, caption:="Model")
+                .AddColumn(field:=SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHLAYERSTOCKLOCATIONFULLNAME, columnType:=ColumnType.TextColumn, caption:="Dispatch Pallet")
 
-                _report.AddSection(sectionItem:= .ToSection(), spacerType:=SpacerType.Generic_Single)
+                _report.AddSection(sectionItem:= .ToSection(), spacerType:=SpacerType.Full)
             End With
 
 

@@ -29,7 +29,7 @@ Namespace Global.GALROREN.Common.Reports.DispatchOrder.Excel
         Private ReadOnly _hasNonZeroTransportCostDispatchLoadOrder As Boolean
         Private ReadOnly _orderDateFrom As Date?
         Private ReadOnly _orderDateTo As Date?
-        Private ReadOnly _dispatchOrder_ListCacheItem As CacheItem
+        Private ReadOnly _dispatchOrder_ListCacheItem As Framework.CacheItem
         Public ReadOnly Property DocumentFileName As String = "Dispatch Orders Report" Implements IReport.DocumentFileName
 
         Public Sub New(ByVal FilterDispatchOrderStatusID As Integer?, ByVal DispatchOrderNo As Integer?, ByVal DispatchOrderPriorityID As Integer?, ByVal DispatchOrderTypeID As Integer?, ByVal IsSpecifiedSerialNo As Boolean, ByVal IsNotSpecifiedSerialNo As Boolean, ByVal ConsignmentClientID As Integer?, ByVal OwnerClientID As Integer?, ByVal DispatchToClientID As Integer?, ByVal ClientPORef As String, ByVal IsRepatriation As Boolean, ByVal HasNonZeroTransportCostDispatchLoadOrder As Boolean, ByVal OrderDateFrom As Date?, ByVal OrderDateTo As Date?)
@@ -84,35 +84,35 @@ Namespace Global.GALROREN.Common.Reports.DispatchOrder.Excel
             With listSection
 
                 ' vbCrLf splits a header over two lines, which keeps narrow columns readable.
-                .AddColumn(Fields.DISPATCHORDERNOTEXT, ColumnType.String,,, "Dispatch" & vbCrLf & "Order No", , , 80)
+                .AddColumn(Fields.DISPATCHORDERNOTEXT, ColumnType.TextColumn,,, "Dispatch" & vbCrLf & "Order No", , , 80)
                 ' Date columns are declared String and shaped only by the format. This gives day,
                 ' short month name, four-digit year and 24-hour time. The picking-complete column
                 ' drops the time.
-                .AddColumn(Fields.ORDERDATETIME, ColumnType.String, , AlignmentH.Centre, "Order Date/Time", , , 100, , , "{0:dd MMM yyyy HH:mm}")
-                .AddColumn(Fields.PRIORITYNAME, ColumnType.String,,, "Pick Priority", , , 100)
-                .AddColumn(Fields.ISREPATRIATION, ColumnType.Boolean, , AlignmentH.Centre, "Repatriation?", , , 90)
-                .AddColumn(Fields.CONSIGNMENTCLIENTNAME, ColumnType.String,,, "Consignment" & vbCrLf & "Client", , , 100)
-                .AddColumn(Fields.OWNERCLIENTNAME, ColumnType.String,,, "Owner", , , 120)
-                .AddColumn(Fields.DISPATCHTOCLIENTNAME, ColumnType.String,,, "Dispatch" & vbCrLf & "To Client", , , 100)
-                .AddColumn(Fields.DISPATCHTOFULLADDRESS, ColumnType.String,,, "Dispatch" & vbCrLf & "To Address", , , 150)
-                .AddColumn(Fields.DISPATCHORDERTYPENAME, ColumnType.String,,, "Order Type", , , 80)
-                .AddColumn(Fields.ISSPECIFIEDSERIALNO, ColumnType.Boolean, , AlignmentH.Centre, "Specified" & vbCrLf & "Serial No?", , , 60)
-                .AddColumn(Fields.CLIENTPOREF, ColumnType.String,,, "Client" & vbCrLf & "PO Ref", , , 90)
-                .AddColumn(Fields.HASNONZEROTRANSPORTCOSTDISPATCHLOADORDER, ColumnType.Boolean, , AlignmentH.Centre, "Transport" & vbCrLf & "Costs?", , , 60)
-                .AddColumn(Fields.AVAILABLETOPROCESSDATETIME, ColumnType.String, , AlignmentH.Centre, "Available To Pick" & vbCrLf & "Date/Time", , , 120, , , "{0:dd MMM yyyy HH:mm}")
-                .AddColumn(Fields.PICKINGCOMPLETEDATE, ColumnType.String, , AlignmentH.Centre, "Picking Complete" & vbCrLf & "Date", , , 120, , , "{0:dd MMM yyyy}")
-                .AddColumn(Fields.LASTDISPATCHEDDATETIME, ColumnType.String, , AlignmentH.Centre, "Last Dispatched" & vbCrLf & "Date/Time", , , 120, , , "{0:dd MMM yyyy HH:mm}")
+                .AddColumn(Fields.ORDERDATETIME, ColumnType.TextColumn, , AlignmentH.MiddleCenter, "Order Date/Time", , , 100, , , "{0:dd MMM yyyy HH:mm}")
+                .AddColumn(Fields.PRIORITYNAME, ColumnType.TextColumn,,, "Pick Priority", , , 100)
+                .AddColumn(Fields.ISREPATRIATION, ColumnType.CheckboxColumn, , AlignmentH.MiddleCenter, "Repatriation?", , , 90)
+                .AddColumn(Fields.CONSIGNMENTCLIENTNAME, ColumnType.TextColumn,,, "Consignment" & vbCrLf & "Client", , , 100)
+                .AddColumn(Fields.OWNERCLIENTNAME, ColumnType.TextColumn,,, "Owner", , , 120)
+                .AddColumn(Fields.DISPATCHTOCLIENTNAME, ColumnType.TextColumn,,, "Dispatch" & vbCrLf & "To Client", , , 100)
+                .AddColumn(Fields.DISPATCHTOFULLADDRESS, ColumnType.TextColumn,,, "Dispatch" & vbCrLf & "To Address", , , 150)
+                .AddColumn(Fields.DISPATCHORDERTYPENAME, ColumnType.TextColumn,,, "Order Type", , , 80)
+                .AddColumn(Fields.ISSPECIFIEDSERIALNO, ColumnType.CheckboxColumn, , AlignmentH.MiddleCenter, "Specified" & vbCrLf & "Serial No?", , , 60)
+                .AddColumn(Fields.CLIENTPOREF, ColumnType.TextColumn,,, "Client" & vbCrLf & "PO Ref", , , 90)
+                .AddColumn(Fields.HASNONZEROTRANSPORTCOSTDISPATCHLOADORDER, ColumnType.CheckboxColumn, , AlignmentH.MiddleCenter, "Transport" & vbCrLf & "Costs?", , , 60)
+                .AddColumn(Fields.AVAILABLETOPROCESSDATETIME, ColumnType.TextColumn, , AlignmentH.MiddleCenter, "Available To Pick" & vbCrLf & "Date/Time", , , 120, , , "{0:dd MMM yyyy HH:mm}")
+                .AddColumn(Fields.PICKINGCOMPLETEDATE, ColumnType.TextColumn, , AlignmentH.MiddleCenter, "Picking Complete" & vbCrLf & "Date", , , 120, , , "{0:dd MMM yyyy}")
+                .AddColumn(Fields.LASTDISPATCHEDDATETIME, ColumnType.TextColumn, , AlignmentH.MiddleCenter, "Last Dispatched" & vbCrLf & "Date/Time", , , 120, , , "{0:dd MMM yyyy HH:mm}")
                 ' Each count column is summed in the grid footer. "{0:n0}" shows whole numbers
                 ' with group separators, so 12345 prints as 12,345 under an English culture.
-                .AddColumn(Fields.MAXASSETCOUNT, ColumnType.DecimalNumber, ColumnSummaryType.Total, AlignmentH.Right, "Max No" & vbCrLf & "of Assets", , , 60, , , "{0:n0}")
-                .AddColumn(Fields.TOTALASSETCOUNT, ColumnType.DecimalNumber, ColumnSummaryType.Total, AlignmentH.Right, "No of Assets" & vbCrLf & "Assigned", , , 60, , , "{0:n0}")
-                .AddColumn(Fields.DISPATCHEDASSETCOUNT, ColumnType.DecimalNumber, ColumnSummaryType.Total, AlignmentH.Right, "No of Assets" & vbCrLf & "Dispatched", , , 70, , , "{0:n0}")
-                .AddColumn(Fields.STOCKLOCATION_DISPATCHPALLETCOUNT, ColumnType.DecimalNumber, ColumnSummaryType.Total, AlignmentH.Right, "No of" & vbCrLf & "Pallets", , , 60, , , "{0:n0}")
-                .AddColumn(Fields.DISPATCHORDERSTATUSNAME, ColumnType.String,,, "Status", , , 80)
+                .AddColumn(Fields.MAXASSETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "Max No" & vbCrLf & "of Assets", , , 60, , , "{0:n0}")
+                .AddColumn(Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of Assets" & vbCrLf & "Assigned", , , 60, , , "{0:n0}")
+                .AddColumn(Fields.DISPATCHEDASSETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of Assets" & vbCrLf & "Dispatched", , , 70, , , "{0:n0}")
+                .AddColumn(Fields.STOCKLOCATION_DISPATCHPALLETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Pallets", , , 60, , , "{0:n0}")
+                .AddColumn(Fields.DISPATCHORDERSTATUSNAME, ColumnType.TextColumn,,, "Status", , , 80)
 
             End With
 
-            _report.AddSection(listSection, SpacerType.Spacer)
+            _report.AddSection(listSection, SpacerType.Full)
 
         End Sub
 

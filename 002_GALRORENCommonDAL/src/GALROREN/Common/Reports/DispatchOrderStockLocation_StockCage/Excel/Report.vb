@@ -53,21 +53,21 @@ Namespace Global.GALROREN.Common.Reports.DispatchOrderStockLocation_StockCage.Ex
         Private Sub DispatchOrderStockLocation_StockCageListGrid()
             Dim table As New RalnoRo.Reporting.Sections.GridSection(_report.PageType,
                                                                         _dispatchOrderStockLocation_StockCageListCacheItem.Data,
-                                                                        AbstractBorderType.Ladder, False, 8, False, , False)
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.STOCKCAGESTOCKLOCATIONNAME, ColumnType.Text, , AlignmentH.Left, "Stock Cage", "", , 150)
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.LOCATIONNAME, ColumnType.Text, , AlignmentH.Left, "Location", "", , 150)
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.Text, , AlignmentH.Left, "Stock" & vbCrLf & "Location", "", , 150)
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.HANDLINGUNITSTOCKLOCATIONNAME, ColumnType.Text, , AlignmentH.Left, "Handling" & vbCrLf & "Unit", "", , 150)
+                                                                        AbstractBorderType.OuterAndHorizontal, False, 8, False, , False)
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.STOCKCAGESTOCKLOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Stock Cage", "", , 150)
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.LOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Location", "", , 150)
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Stock" & vbCrLf & "Location", "", , 150)
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.HANDLINGUNITSTOCKLOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Handling" & vbCrLf & "Unit", "", , 150)
             ' Layer count has no summary type, so it gets no total, while the asset count columns
             ' after it are summed. "{0:n0}" shows whole numbers with group separators, e.g. 1234
             ' as "1,234" in an English culture.
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.STOCKCAGELAYERCOUNT, ColumnType.Number, , AlignmentH.Right, "No of Layers", , , 60, , , "{0:n0}")
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.ISWHOLESTOCKCAGE, ColumnType.YesNo, , AlignmentH.Center, "Whole" & vbCrLf & "Stock Cage?", "", , 60)
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.CURRENTDISPATCHORDERASSETCOUNT, ColumnType.Number, ColumnSummaryType.Sum, AlignmentH.Right, "No of Asset(s)" & vbCrLf & "On Order", , , 60, , , "{0:n0}")
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.ANOTHERDISPATCHORDERASSETCOUNT, ColumnType.Number, ColumnSummaryType.Sum, AlignmentH.Right, "No of Asset(s)" & vbCrLf & "On Another Order", , , 60, , , "{0:n0}")
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.NODISPATCHORDERASSETCOUNT, ColumnType.Number, ColumnSummaryType.Sum, AlignmentH.Right, "No of Asset(s)" & vbCrLf & "For Re-Sort", , , 60, , , "{0:n0}")
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.TOTALASSETCOUNT, ColumnType.Number, ColumnSummaryType.Sum, AlignmentH.Right, "Total" & vbCrLf & "Asset(s)", , , 60, , , "{0:n0}")
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.PICKEDMOVEMENTCOUNT, ColumnType.Number, ColumnSummaryType.Sum, AlignmentH.Right, "No of Asset(s)" & vbCrLf & "Picked", , , 60, , , "{0:n0}")
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.STOCKCAGELAYERCOUNT, ColumnType.MaskedColumn, , AlignmentH.MiddleRight, "No of Layers", , , 60, , , "{0:n0}")
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.ISWHOLESTOCKCAGE, ColumnType.CheckboxColumn, , AlignmentH.MiddleCenter, "Whole" & vbCrLf & "Stock Cage?", "", , 60)
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.CURRENTDISPATCHORDERASSETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of Asset(s)" & vbCrLf & "On Order", , , 60, , , "{0:n0}")
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.ANOTHERDISPATCHORDERASSETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of Asset(s)" & vbCrLf & "On Another Order", , , 60, , , "{0:n0}")
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.NODISPATCHORDERASSETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of Asset(s)" & vbCrLf & "For Re-Sort", , , 60, , , "{0:n0}")
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "Total" & vbCrLf & "Asset(s)", , , 60, , , "{0:n0}")
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageList.Fields.PICKEDMOVEMENTCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of Asset(s)" & vbCrLf & "Picked", , , 60, , , "{0:n0}")
 
             _report.AddSection(table)
 

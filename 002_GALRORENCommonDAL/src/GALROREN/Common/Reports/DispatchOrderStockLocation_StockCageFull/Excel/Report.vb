@@ -58,19 +58,19 @@ Namespace Global.GALROREN.Common.Reports.DispatchOrderStockLocation_StockCageFul
         Private Sub DispatchOrderStockLocation_StockCageFullListGrid()
             Dim table As New RalnoRo.Reporting.Sections.GridSection(_report.PageType,
                                                                         _dispatchOrderStockLocation_StockCageFullListCacheItem.Data,
-                                                                        AbstractBorderType.Ladder, False, 8, False, , False)
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.LOCATIONNAME, ColumnType.Text, , AlignmentH.Left, "Location", "", , 150)
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.Text, , AlignmentH.Left, "Stock Location", "", , 150)
+                                                                        AbstractBorderType.OuterAndHorizontal, False, 8, False, , False)
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.LOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Location", "", , 150)
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Stock Location", "", , 150)
 
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.HANDLINGUNITSTOCKLOCATIONNAME, ColumnType.Text, , AlignmentH.Left, "Handling Unit", "", , 150)
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.STOCKCAGESTOCKLOCATIONNAME, ColumnType.Text, , AlignmentH.Left, "Stock Cage", "", , 150)
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.DISPATCHORDERCOUNT, ColumnType.Number, , AlignmentH.Right, "No of" & vbCrLf & "Dispatch Orders", , , 60, , , "{0:n0}")
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.ALLDISPATCHORDERASSETCOUNT, ColumnType.Number, , AlignmentH.Right, "No of Assets" & vbCrLf & "on Dispatch Orders", , , 60, , , "{0:n0}")
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.TOTALASSETCOUNT, ColumnType.Number, , AlignmentH.Right, "No of Assets", , , 60, , , "{0:n0}")
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.HANDLINGUNITSTOCKLOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Handling Unit", "", , 150)
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.STOCKCAGESTOCKLOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Stock Cage", "", , 150)
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.DISPATCHORDERCOUNT, ColumnType.MaskedColumn, , AlignmentH.MiddleRight, "No of" & vbCrLf & "Dispatch Orders", , , 60, , , "{0:n0}")
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.ALLDISPATCHORDERASSETCOUNT, ColumnType.MaskedColumn, , AlignmentH.MiddleRight, "No of Assets" & vbCrLf & "on Dispatch Orders", , , 60, , , "{0:n0}")
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, , AlignmentH.MiddleRight, "No of Assets", , , 60, , , "{0:n0}")
             ' The column is typed Text but carries the format "{0:dd MMM yyyy}", which gives a
             ' two-digit day, an abbreviated month name and a four-digit year.
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.AVAILABLETOPROCESSDATE, ColumnType.Text, , AlignmentH.Center, "Available to" & vbCrLf & "Pick Date", "", , 90, , , "{0:dd MMM yyyy}")
-            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.PRIORITYNAME, ColumnType.Text, , AlignmentH.Left, "Pick" & vbCrLf & "Priority", "", , 90)
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.AVAILABLETOPROCESSDATE, ColumnType.TextColumn, , AlignmentH.MiddleCenter, "Available to" & vbCrLf & "Pick Date", "", , 90, , , "{0:dd MMM yyyy}")
+            table.AddColumn(GALROREN.Common.DAL.Silos.DispatchOrderStockLocation_StockCageFullList.Fields.PRIORITYNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Pick" & vbCrLf & "Priority", "", , 90)
 
             _report.AddSection(table)
 

@@ -59,50 +59,50 @@ Namespace Global.GALROREN.Common.Reports.DispatchOrder_Asset.Excel
         Private Sub SalesOrderLine_ByDispatchOrderIDGrid()
 
             ' The trailing argument is the label for the grid's total row.
-            Dim gridSection As New GridSection(_report.PageType, _salesOrderLine_ByDispatchOrderIDCacheItem.Data, AbstractBorderType.Square, , , ,,,,"Total")
+            Dim gridSection As New GridSection(_report.PageType, _salesOrderLine_ByDispatchOrderIDCacheItem.Data, AbstractBorderType.All, , , ,,,,"Total")
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.ASSETSERIALNO, ColumnType.Text, , , "Serial No", , , 90)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.ASSETSERIALNO, ColumnType.TextColumn, , , "Serial No", , , 90)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.LOCATIONNAME, ColumnType.Text, , , "Location", , , 90)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.LOCATIONNAME, ColumnType.TextColumn, , , "Location", , , 90)
 
             ' vbNewLine splits the header over two lines to keep the column narrow.
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.Text, , , "Stock" & vbNewLine & "Location", , , 90)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.TextColumn, , , "Stock" & vbNewLine & "Location", , , 90)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.HANDLINGUNITSTOCKLOCATIONNAME, ColumnType.Text, , , "Handling" & vbNewLine & "Unit", , , 90)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.HANDLINGUNITSTOCKLOCATIONNAME, ColumnType.TextColumn, , , "Handling" & vbNewLine & "Unit", , , 90)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.STOCKLAYERSTOCKLOCATIONFULLNAME, ColumnType.Text, , , "Stock Cage" & vbNewLine & "Ref & Layer", , , 90)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.STOCKLAYERSTOCKLOCATIONFULLNAME, ColumnType.TextColumn, , , "Stock Cage" & vbNewLine & "Ref & Layer", , , 90)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHLAYERSTOCKLOCATIONFULLNAME, ColumnType.Text, , , "Dispatch Pallet" & vbNewLine & "Ref & Layer", , , 90)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHLAYERSTOCKLOCATIONFULLNAME, ColumnType.TextColumn, , , "Dispatch Pallet" & vbNewLine & "Ref & Layer", , , 90)
 
             ' The date is shown as text through this format: two-digit day, abbreviated month
             ' name, four-digit year.
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHAPPROVEDDATE, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Centre, "Dispatch" & vbNewLine & "Approved Date", , , 90, , , "{0:dd MMM yyyy}")
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHAPPROVEDDATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Dispatch" & vbNewLine & "Approved Date", , , 90, , , "{0:dd MMM yyyy}")
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHAPPROVEDUSERINITIALS, ColumnType.Text, , , "Dispatch" & vbNewLine & "Approved By", , , 90)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHAPPROVEDUSERINITIALS, ColumnType.TextColumn, , , "Dispatch" & vbNewLine & "Approved By", , , 90)
 
             ' These text columns are wider than the location columns above them, at 140 instead of
             ' 90.
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHEDTEXT, ColumnType.Text, , , "Dispatched", , , 140)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHEDTEXT, ColumnType.TextColumn, , , "Dispatched", , , 140)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHAPPROVEDSTATUSNAME, ColumnType.Text, , , "Dispatch Status", , , 140)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHAPPROVEDSTATUSNAME, ColumnType.TextColumn, , , "Dispatch Status", , , 140)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.CONSIGNMENTCLIENTNAME, ColumnType.Text, , , "Consignment Client", , , 140)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.CONSIGNMENTCLIENTNAME, ColumnType.TextColumn, , , "Consignment Client", , , 140)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.OWNERCLIENTNAME, ColumnType.Text, , , "Owner", , , 160)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.OWNERCLIENTNAME, ColumnType.TextColumn, , , "Owner", , , 160)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.SERVICECONTRACTNAME, ColumnType.Text, , , "Service Contract", , , 140)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.SERVICECONTRACTNAME, ColumnType.TextColumn, , , "Service Contract", , , 140)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.ASSETTYPENAME, ColumnType.Text, , , "Asset Type", , , 140)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.ASSETTYPENAME, ColumnType.TextColumn, , , "Asset Type", , , 140)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.ASSETMODELNAME, ColumnType.Text, , , "Model", , , 140)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.ASSETMODELNAME, ColumnType.TextColumn, , , "Model", , , 140)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.MODELGROUPNAME, ColumnType.Text, , , "Model Group", , , 120)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.MODELGROUPNAME, ColumnType.TextColumn, , , "Model Group", , , 120)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.RETURNREASONNAME, ColumnType.Text, , , "Return" & vbNewLine & "Reason", , , 160)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.RETURNREASONNAME, ColumnType.TextColumn, , , "Return" & vbNewLine & "Reason", , , 160)
 
-            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.CRITICALFAILURECATEGORYNAME, ColumnType.Text, , , "Failure Category", , , 120)
+            gridSection.AddColumn(SalesOrderLine_ByDispatchOrderID.Fields.CRITICALFAILURECATEGORYNAME, ColumnType.TextColumn, , , "Failure Category", , , 120)
 
-            _report.AddSection(gridSection, SpacerType.OneLine)
+            _report.AddSection(gridSection, SpacerType.Full)
 
         End Sub
 

@@ -58,30 +58,30 @@ Namespace Global.GALROREN.Common.Reports.DispatchOrder_DispatchOrder.Excel
 
         Private Sub DispatchOrder_DispatchListGrid()
 
-            Dim gridSection As New GridSection(_report.PageType, _dispatchOrder_DispatchListCacheItem.Data, AbstractBorderType.Square, , , ,,,,"Total")
+            Dim gridSection As New GridSection(_report.PageType, _dispatchOrder_DispatchListCacheItem.Data, AbstractBorderType.All, , , ,,,,"Total")
 
             ' Columns without a width argument take the grid's default width.
-            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.CONSIGNMENTCLIENTNAME, ColumnType.Text, , , "Consignment Client")
+            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.CONSIGNMENTCLIENTNAME, ColumnType.TextColumn, , , "Consignment Client")
 
-            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.DISPATCHTOCLIENTNAME, ColumnType.Text, , , "Dispatch" & vbnewline & "To Client")
+            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.DISPATCHTOCLIENTNAME, ColumnType.TextColumn, , , "Dispatch" & vbnewline & "To Client")
 
-            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.DISPATCHORDERNOTEXT, ColumnType.Text, , , "Dispatch" & vbnewline & "Order No")
+            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.DISPATCHORDERNOTEXT, ColumnType.TextColumn, , , "Dispatch" & vbnewline & "Order No")
 
             ' YesNo renders the Boolean as yes or no. There is no summary because a flag has
             ' nothing to total.
-            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.HASNONZEROTRANSPORTCOSTDISPATCHLOADORDER, ColumnType.YesNo, ColumnSummaryType.None, AlignmentH.Centre, "Transport" & vbnewline & "Costs?", , ,60)
+            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.HASNONZEROTRANSPORTCOSTDISPATCHLOADORDER, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Transport" & vbnewline & "Costs?", , ,60)
 
-            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.DISPATCHORDERTYPENAME, ColumnType.Text, , , "Order" & vbnewline & "Type")
+            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.DISPATCHORDERTYPENAME, ColumnType.TextColumn, , , "Order" & vbnewline & "Type")
 
-            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.DISPATCHEDDATE, ColumnType.Text, , AlignmentH.Centre, "Dispatch" & vbnewline & "Date",,,90,,,"{0:dd MMM yyyy}")
+            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.DISPATCHEDDATE, ColumnType.TextColumn, , AlignmentH.MiddleCenter, "Dispatch" & vbnewline & "Date",,,90,,,"{0:dd MMM yyyy}")
 
             ' The counts use DecimalNumber so that Sum can total them. The format "{0:n0}" drops
             ' decimals and groups thousands, so 1234 shows as 1,234.
-            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.SALESORDERLINECOUNT, ColumnType.DecimalNumber, ColumnSummaryType.Sum, AlignmentH.Right, "No of Assets" & vbnewline & "Dispatched", , ,90, , ,"{0:n0}")
+            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.SALESORDERLINECOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of Assets" & vbnewline & "Dispatched", , ,90, , ,"{0:n0}")
 
-            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.DISPATCHEDFROMSTOCKCAGESTOCKLOCATIONCOUNT, ColumnType.DecimalNumber, ColumnSummaryType.Sum, AlignmentH.Right, "No of Pallets" & vbnewline & "Dispatched", , ,90, , ,"{0:n0}")
+            gridSection.AddColumn(DispatchOrder_DispatchList.Fields.DISPATCHEDFROMSTOCKCAGESTOCKLOCATIONCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of Pallets" & vbnewline & "Dispatched", , ,90, , ,"{0:n0}")
 
-            _report.AddSection(gridSection, SpacerType.OneLine)
+            _report.AddSection(gridSection, SpacerType.Full)
 
         End Sub
 

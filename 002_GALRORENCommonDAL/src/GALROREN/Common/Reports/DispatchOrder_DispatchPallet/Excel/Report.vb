@@ -35,7 +35,7 @@ Public Class Report
 
         ' The argument order (location, order, load) differs from the constructor's. A failed load
         ' throws here, so no half-built report can exist.
-        _stockLocation_DispatchPalletListCacheItem = StockLocation_DispatchPalletList.Get(Nothing, _locationID, _dispatchOrderID, _dispatchLoadID)
+        _stockLocation_DispatchPalletListCacheItem = APSV.DataLayer.StockLocation_DispatchPalletList.Get(Nothing, _locationID, _dispatchOrderID, _dispatchLoadID)
         If Not _stockLocation_DispatchPalletListCacheItem.Success Then
             Throw New CacheItemException(_stockLocation_DispatchPalletListCacheItem)
         End If
@@ -56,17 +56,17 @@ Public Class Report
 
         Dim gsStockLocation_DispatchPalletList = New GridSection(_report.PageType, _stockLocation_DispatchPalletListCacheItem.Data, AbstractBorderType.All)
 
-        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.DISPATCHPALLETSTOCKLOCATIONNAME, Constants.ColumnType.Text, , Left, "Dispatch" + vbCrLf + "Pallet", columnWidth:=150)
-        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.LOCATIONNAME, Constants.ColumnType.Text, , Left, "Location", columnWidth:=150)
-        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, Constants.ColumnType.Text, , Left, "Stock" + vbCrLf + "Location", columnWidth:=150)
-        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.DISPATCHLOADNOTEXT, Constants.ColumnType.Text, , Left, "Dispatch" + vbCrLf + "Load", columnWidth:=90)
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.DISPATCHPALLETSTOCKLOCATIONNAME, ColumnType.TextColumn, , MiddleLeft, "Dispatch" + vbCrLf + "Pallet", width:=150)
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.LOCATIONNAME, ColumnType.TextColumn, , MiddleLeft, "Location", width:=150)
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.TextColumn, , MiddleLeft, "Stock" + vbCrLf + "Location", width:=150)
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.DISPATCHLOADNOTEXT, ColumnType.TextColumn, , MiddleLeft, "Dispatch" + vbCrLf + "Load", width:=90)
         ' "{0:n0}" shows whole numbers with group separators, so 1234 appears as "1,234". vbCrLf
         ' splits the header over two lines.
-        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.LAYERCOUNT, Constants.ColumnType.Number, , Right, "No of" + vbCrLf + "Layers", , , 60, , , "{0:n0}")
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.LAYERCOUNT, ColumnType.MaskedColumn, , MiddleRight, "No of" + vbCrLf + "Layers", , , 60, , , "{0:n0}")
         ' This is the only column with a Sum summary. Layer counts are not totalled.
-        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.SALESORDERLINE_ISINSTOCKCOUNT, Constants.ColumnType.Number, Constants.ColumnSummaryType.Sum, Right, "No of" + vbCrLf + "Assets", , , 60, , , "{0:n0}")
-        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.STOCKLOCATIONSTATUSNAME, Constants.ColumnType.Text, , Left, "Status", columnWidth:=150)
-        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.ADDEDTEXT, Constants.ColumnType.Text, , Left, "Added", columnWidth:=90)
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.SALESORDERLINE_ISINSTOCKCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, MiddleRight, "No of" + vbCrLf + "Assets", , , 60, , , "{0:n0}")
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.STOCKLOCATIONSTATUSNAME, ColumnType.TextColumn, , MiddleLeft, "Status", width:=150)
+        gsStockLocation_DispatchPalletList.AddColumn(DAL.Silos.StockLocation_DispatchPalletList.Fields.ADDEDTEXT, ColumnType.TextColumn, , MiddleLeft, "Added", width:=90)
 
         _report.AddSection(gsStockLocation_DispatchPalletList)
 

@@ -29,7 +29,7 @@ Public Class Report
         _dispatchOrderID = DispatchOrderID
 
         ' The brackets escape Get, which is a Visual Basic keyword.
-        _dispatchOrder_InvalidImportCacheItem = DispatchOrder_InvalidImport.[Get](_dispatchOrderID)
+        _dispatchOrder_InvalidImportCacheItem = APSV.DataLayer.DispatchOrder_InvalidImport.[Get](_dispatchOrderID)
         If Not _dispatchOrder_InvalidImportCacheItem.Success Then
             Throw New CacheItemException(_dispatchOrder_InvalidImportCacheItem)
         End If
@@ -50,9 +50,9 @@ Public Class Report
 
         ' "{0:f0}" prints no decimals and no group separator, so row 1234 shows as "1234". This
         ' lets the value be matched to the row number in the imported sheet.
-        gsDispatchOrder_InvalidImport.AddColumn(DAL.Silos.DispatchOrder_InvalidImport.Fields.ROWNO, Constants.ColumnType.Number, , Right, "Excel" + vbCrLf + "Row No", , , 60, , , "{0:f0}")
-        gsDispatchOrder_InvalidImport.AddColumn(DAL.Silos.DispatchOrder_InvalidImport.Fields.ASSETSERIALNO, Constants.ColumnType.Text, , Left, "Serial No", columnWidth:=90)
-        gsDispatchOrder_InvalidImport.AddColumn(DAL.Silos.DispatchOrder_InvalidImport.Fields.ERRORMESSAGE, Constants.ColumnType.Text, , Left, "Error Message", columnWidth:=250)
+        gsDispatchOrder_InvalidImport.AddColumn(DAL.Silos.DispatchOrder_InvalidImport.Fields.ROWNO, ColumnType.MaskedColumn, , MiddleRight, "Excel" + vbCrLf + "Row No", , , 60, , , "{0:f0}")
+        gsDispatchOrder_InvalidImport.AddColumn(DAL.Silos.DispatchOrder_InvalidImport.Fields.ASSETSERIALNO, ColumnType.TextColumn, , MiddleLeft, "Serial No", width:=90)
+        gsDispatchOrder_InvalidImport.AddColumn(DAL.Silos.DispatchOrder_InvalidImport.Fields.ERRORMESSAGE, ColumnType.TextColumn, , MiddleLeft, "Error Message", width:=250)
 
         _report.AddSection(gsDispatchOrder_InvalidImport)
 

@@ -33,7 +33,7 @@ Public Class Report
 
         ' The first two arguments are fixed (Nothing and False). Only the type and the search text
         ' come from the caller.
-        _failureCategory_ListCacheItem = FailureCategory_List.Get(Nothing, False, _serviceItemTypeID, _dBSearchText)
+        _failureCategory_ListCacheItem = APSV.DataLayer.FailureCategory_List.Get(Nothing, False, _serviceItemTypeID, _dBSearchText)
         If Not _failureCategory_ListCacheItem.Success Then
             Throw New CacheItemException(_failureCategory_ListCacheItem)
         End If
@@ -56,16 +56,16 @@ Public Class Report
 
         Dim gsFailureCategory_List = New GridSection(_report.PageType, _failureCategory_ListCacheItem.Data, AbstractBorderType.All)
 
-        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.SERVICEITEMTYPENAME, Constants.ColumnType.Text, , Left, "Step Type", , , 150)
-        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.FAILURECATEGORYNAME, Constants.ColumnType.Text, , Left, "Failure Category Name", , , 200)
-        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.FAILURECODE, Constants.ColumnType.Text, , Left, "Failure Code", , , 150)
+        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.SERVICEITEMTYPENAME, ColumnType.TextColumn, , MiddleLeft, "Step Type", , , 150)
+        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.FAILURECATEGORYNAME, ColumnType.TextColumn, , MiddleLeft, "Failure Category Name", , , 200)
+        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.FAILURECODE, ColumnType.TextColumn, , MiddleLeft, "Failure Code", , , 150)
         ' This column is the only one without an explicit width.
-        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.FAILURECATEGORYDESC, Constants.ColumnType.Text, , Left, "Failure Category Desc")
+        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.FAILURECATEGORYDESC, ColumnType.TextColumn, , MiddleLeft, "Failure Category Desc")
         ' The Boolean flag columns are centred and use two-line headers split with vbCrLf.
-        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.ISINVOICEASMAJORREPAIR, Constants.ColumnType.Boolean, , Center, "Invoice As" + vbCrLf + "Major Repair?", , , 90)
-        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.ISINVOICEASPAINTREPAIRBOSS, Constants.ColumnType.Boolean, , Center, "Invoice As" + vbCrLf + "Paint Repair (Boss)?", , , 90)
-        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.ISINVOICEASPAINTREPAIRCANNISTER, Constants.ColumnType.Boolean, , Center, "Invoice As" + vbCrLf + "Paint Repair (Cannister)?", , , 90)
-        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.ISACTIVE, Constants.ColumnType.Boolean, , Center, "Active?", , , 60)
+        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.ISINVOICEASMAJORREPAIR, ColumnType.CheckboxColumn, , MiddleCenter, "Invoice As" + vbCrLf + "Major Repair?", , , 90)
+        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.ISINVOICEASPAINTREPAIRBOSS, ColumnType.CheckboxColumn, , MiddleCenter, "Invoice As" + vbCrLf + "Paint Repair (Boss)?", , , 90)
+        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.ISINVOICEASPAINTREPAIRCANNISTER, ColumnType.CheckboxColumn, , MiddleCenter, "Invoice As" + vbCrLf + "Paint Repair (Cannister)?", , , 90)
+        gsFailureCategory_List.AddColumn(DAL.Silos.FailureCategory_List.Fields.ISACTIVE, ColumnType.CheckboxColumn, , MiddleCenter, "Active?", , , 60)
 
         _report.AddSection(gsFailureCategory_List)
 

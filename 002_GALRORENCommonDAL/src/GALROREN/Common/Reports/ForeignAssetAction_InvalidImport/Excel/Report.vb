@@ -32,7 +32,7 @@ Public Class Report
         _consignmentClientID = ConsignmentClientID
 
         ' The brackets escape the Get keyword.
-        _foreignAssetAction_InvalidImportCacheItem = ForeignAssetAction_InvalidImport.[Get](_consignmentClientID)
+        _foreignAssetAction_InvalidImportCacheItem = APSV.DataLayer.ForeignAssetAction_InvalidImport.[Get](_consignmentClientID)
         If Not _foreignAssetAction_InvalidImportCacheItem.Success Then
             Throw New CacheItemException(_foreignAssetAction_InvalidImportCacheItem)
         End If
@@ -52,10 +52,10 @@ Public Class Report
 
         ' "{0:f0}" shows the row number without decimals or group separators, so it matches the
         ' imported sheet's row number.
-        gsForeignAssetAction_InvalidImport.AddColumn(DAL.Silos.ForeignAssetAction_InvalidImport.Fields.ROWNO, Constants.ColumnType.Number, , Right, "Excel" + vbCrLf + "Row No", , , 60, , , "{0:f0}")
-        gsForeignAssetAction_InvalidImport.AddColumn(DAL.Silos.ForeignAssetAction_InvalidImport.Fields.ASSETSERIALNO, Constants.ColumnType.Text, , Left, "Serial No", , , 200)
-        gsForeignAssetAction_InvalidImport.AddColumn(DAL.Silos.ForeignAssetAction_InvalidImport.Fields.ACTIONTEXT, Constants.ColumnType.Text, , Left, "Action Text", , , 400)
-        gsForeignAssetAction_InvalidImport.AddColumn(DAL.Silos.ForeignAssetAction_InvalidImport.Fields.ERRORMESSAGE, Constants.ColumnType.Text, , Left, "Error Message", , , 450)
+        gsForeignAssetAction_InvalidImport.AddColumn(DAL.Silos.ForeignAssetAction_InvalidImport.Fields.ROWNO, ColumnType.MaskedColumn, , MiddleRight, "Excel" + vbCrLf + "Row No", , , 60, , , "{0:f0}")
+        gsForeignAssetAction_InvalidImport.AddColumn(DAL.Silos.ForeignAssetAction_InvalidImport.Fields.ASSETSERIALNO, ColumnType.TextColumn, , MiddleLeft, "Serial No", , , 200)
+        gsForeignAssetAction_InvalidImport.AddColumn(DAL.Silos.ForeignAssetAction_InvalidImport.Fields.ACTIONTEXT, ColumnType.TextColumn, , MiddleLeft, "Action Text", , , 400)
+        gsForeignAssetAction_InvalidImport.AddColumn(DAL.Silos.ForeignAssetAction_InvalidImport.Fields.ERRORMESSAGE, ColumnType.TextColumn, , MiddleLeft, "Error Message", , , 450)
 
         _report.AddSection(gsForeignAssetAction_InvalidImport)
 

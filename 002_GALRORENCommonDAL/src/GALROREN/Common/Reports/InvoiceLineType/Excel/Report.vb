@@ -57,13 +57,13 @@ Namespace Global.GALROREN.Common.Reports.InvoiceLineType.Excel
       grid.AddColumn(InvoiceLineType_List.Fields.PRICEDESC, , , , "Price Basis Desc", , , 150)
       ' Tick columns show the boolean flags. vbCrLf splits each header over two lines to fit the
       ' 60-wide column.
-      grid.AddColumn(InvoiceLineType_List.Fields.ISINVOICETOMANUFACTURERCLIENT, RalnoRo.Reporting.Constants.ColumnType.Tick, , RalnoRo.Reporting.Constants.AlignmentH.Center, "Invoice To" & vbCrLf & "Manufacturer Client?", , , 60)
-      grid.AddColumn(InvoiceLineType_List.Fields.ISPRICEBYASSETTYPE, RalnoRo.Reporting.Constants.ColumnType.Tick, , RalnoRo.Reporting.Constants.AlignmentH.Center, "Price By" & vbCrLf & "Asset Type?", , , 60)
-      grid.AddColumn(InvoiceLineType_List.Fields.ISALLOWNEGATIVEPRICE, RalnoRo.Reporting.Constants.ColumnType.Tick, , RalnoRo.Reporting.Constants.AlignmentH.Center, "Allow" & vbCrLf & "Negative Price?", , , 60)
+      grid.AddColumn(InvoiceLineType_List.Fields.ISINVOICETOMANUFACTURERCLIENT, RalnoRo.Reporting.Constants.ColumnType.CheckboxColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Invoice To" & vbCrLf & "Manufacturer Client?", , , 60)
+      grid.AddColumn(InvoiceLineType_List.Fields.ISPRICEBYASSETTYPE, RalnoRo.Reporting.Constants.ColumnType.CheckboxColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Price By" & vbCrLf & "Asset Type?", , , 60)
+      grid.AddColumn(InvoiceLineType_List.Fields.ISALLOWNEGATIVEPRICE, RalnoRo.Reporting.Constants.ColumnType.CheckboxColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Allow" & vbCrLf & "Negative Price?", , , 60)
       grid.AddColumn(InvoiceLineType_List.Fields.INTERNALDESC, , , , "Internal Description", , , 250)
       grid.AddColumn(InvoiceLineType_List.Fields.NOMINALCODE, , , , "Nominal Code", , , 90)
 
-      _report.AddSection(grid, RalnoRo.Reporting.Constants.SpacerType.OneLine)
+      _report.AddSection(grid, RalnoRo.Reporting.Constants.SpacerType.Full)
 
     End Sub
 

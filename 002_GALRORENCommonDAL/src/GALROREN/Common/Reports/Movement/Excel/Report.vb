@@ -63,7 +63,7 @@ Namespace Global.GALROREN.Common.Reports.Movement.Excel
       grid.AddColumn(Movement_StocktakeList.Fields.ASSETSERIALNO, , , , "Serial No", , , 90)
       ' "{0:f0}" prints the order number with no decimals and no group separators, so 1234 shows
       ' as "1234", not "1,234".
-      grid.AddColumn(Movement_StocktakeList.Fields.DISPATCHORDERNO, RalnoRo.Reporting.Constants.ColumnType.SingleValue, , RalnoRo.Reporting.Constants.AlignmentH.Right, "Dispatch Order" & vbCrLf & "No", , , 60, , , "{0:f0}")
+      grid.AddColumn(Movement_StocktakeList.Fields.DISPATCHORDERNO, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleRight, "Dispatch Order" & vbCrLf & "No", , , 60, , , "{0:f0}")
       grid.AddColumn(Movement_StocktakeList.Fields.CONSIGNMENTCLIENTNAME, , , , "Consignment" & vbCrLf & "Client", , , 150)
       grid.AddColumn(Movement_StocktakeList.Fields.COMPOSITEOWNERCLIENTNAME, , , , "Owner" & vbCrLf & "(or Suggested)", , , 150)
       grid.AddColumn(Movement_StocktakeList.Fields.SERVICECONTRACTNAME, , , , "Service Contract", , , 150)
@@ -73,10 +73,10 @@ Namespace Global.GALROREN.Common.Reports.Movement.Excel
       grid.AddColumn(Movement_StocktakeList.Fields.STOCKTAKEITEMSTATUSNAME, , , , "Status", , , 120)
       ' Uses a 24-hour clock with the abbreviated month name. An entry made at 2:07 pm shows its
       ' time as "14:07".
-      grid.AddColumn(Movement_StocktakeList.Fields.ADDEDDATETIME, , , RalnoRo.Reporting.Constants.AlignmentH.Center, "Added Date/Time", , , 140, , , "{0:dd MMM yyyy HH:mm}")
+      grid.AddColumn(Movement_StocktakeList.Fields.ADDEDDATETIME, , , RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Added Date/Time", , , 140, , , "{0:dd MMM yyyy HH:mm}")
       grid.AddColumn(Movement_StocktakeList.Fields.ADDEDBYUSERINITALS, , , , "Added By", , , 90)
 
-      _report.AddSection(grid, RalnoRo.Reporting.Constants.SpacerType.OneLine)
+      _report.AddSection(grid, RalnoRo.Reporting.Constants.SpacerType.Full)
 
     End Sub
 

@@ -58,21 +58,21 @@ Namespace Global.GALROREN.Common.Reports.OwnerInstaller.Excel
 
 		Private Sub Client_ListGrid()
 			'Grid
-			Dim grid As New GridSection(_report.PageType, _client_ListCacheItem.Data, AbstractBorderType.BottomWeighted, False, 8)
+			Dim grid As New GridSection(_report.PageType, _client_ListCacheItem.Data, AbstractBorderType.HorizontalLines, False, 8)
 
-			grid.AddColumn(DAL.Silos.Client_List.Fields.CLIENTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Client Name")
-			grid.AddColumn(DAL.Silos.Client_List.Fields.CLIENTREF, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Client" & vbCrLf & "Ref")
-			grid.AddColumn(DAL.Silos.Client_List.Fields.KEYCONTACTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Key Contact")
+			grid.AddColumn(DAL.Silos.Client_List.Fields.CLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Client Name")
+			grid.AddColumn(DAL.Silos.Client_List.Fields.CLIENTREF, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Client" & vbCrLf & "Ref")
+			grid.AddColumn(DAL.Silos.Client_List.Fields.KEYCONTACTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Key Contact")
 			' The flag columns are fixed at 90 wide and Active at 60, while the text columns pass
 			' no width.
-			grid.AddColumn(DAL.Silos.Client_List.Fields.HASACTIVECONFIRMEDSERVICECONTRACT, ColumnType.Checkbox, ColumnSummaryType.None, AlignmentH.Centre, "Has Confirmed" & vbCrLf & "Service Contract?", "", Nothing, 90)
-			grid.AddColumn(DAL.Silos.Client_List.Fields.ISOWNER, ColumnType.Checkbox, ColumnSummaryType.None, AlignmentH.Centre, "Owner?", "", Nothing, 90)
-			grid.AddColumn(DAL.Silos.Client_List.Fields.ISINSTALLER, ColumnType.Checkbox, ColumnSummaryType.None, AlignmentH.Centre, "Installer?", "", Nothing, 90)
-			grid.AddColumn(DAL.Silos.Client_List.Fields.ISMANUFACTURER, ColumnType.Checkbox, ColumnSummaryType.None, AlignmentH.Centre, "Manufacturer?", "", Nothing, 90)
-			grid.AddColumn(DAL.Silos.Client_List.Fields.ISOTHER, ColumnType.Checkbox, ColumnSummaryType.None, AlignmentH.Centre, "Other?", "", Nothing, 90)
-			grid.AddColumn(DAL.Silos.Client_List.Fields.ISACTIVE, ColumnType.Checkbox, ColumnSummaryType.None, AlignmentH.Centre, "Active?", "", Nothing, 60)
+			grid.AddColumn(DAL.Silos.Client_List.Fields.HASACTIVECONFIRMEDSERVICECONTRACT, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Has Confirmed" & vbCrLf & "Service Contract?", "", Nothing, 90)
+			grid.AddColumn(DAL.Silos.Client_List.Fields.ISOWNER, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Owner?", "", Nothing, 90)
+			grid.AddColumn(DAL.Silos.Client_List.Fields.ISINSTALLER, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Installer?", "", Nothing, 90)
+			grid.AddColumn(DAL.Silos.Client_List.Fields.ISMANUFACTURER, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Manufacturer?", "", Nothing, 90)
+			grid.AddColumn(DAL.Silos.Client_List.Fields.ISOTHER, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Other?", "", Nothing, 90)
+			grid.AddColumn(DAL.Silos.Client_List.Fields.ISACTIVE, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Active?", "", Nothing, 60)
 
-			_report.AddSection(grid, Constants.SpacerType.Standard)
+			_report.AddSection(grid, Constants.SpacerType.Full)
 
 		End Sub
 

@@ -66,28 +66,28 @@ Namespace Global.GALROREN.Common.Reports.PickList.Excel
 
 		Private Sub PickList_ListGrid()
 			'Grid
-			Dim grid As New GridSection(_report.PageType, _pickList_ListCacheItem.Data, AbstractBorderType.BottomWeighted, False, 8)
+			Dim grid As New GridSection(_report.PageType, _pickList_ListCacheItem.Data, AbstractBorderType.HorizontalLines, False, 8)
 
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTREF, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Transfer No", "", Nothing, 90)
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.FROMLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "From" & vbCrLf & "Location", "", Nothing, 150)
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.FROMSTOCKLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "From Outbound" & vbCrLf & "Stock Location", "", Nothing, 150)
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.TOLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "To" & vbCrLf & "Location", "", Nothing, 150)
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.TOSTOCKLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "To Inbound" & vbCrLf & "Stock Location", "", Nothing, 150)
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTREF, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Transfer No", "", Nothing, 90)
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.FROMLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "From" & vbCrLf & "Location", "", Nothing, 150)
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.FROMSTOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "From Outbound" & vbCrLf & "Stock Location", "", Nothing, 150)
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.TOLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "To" & vbCrLf & "Location", "", Nothing, 150)
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.TOSTOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "To Inbound" & vbCrLf & "Stock Location", "", Nothing, 150)
 			' The column type is String, and the value is shown through this format as day,
 			' abbreviated month name and four-digit year.
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKDATE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Centre, "Transfer Date", "", Nothing, 90, Nothing, Nothing, "{0:dd MMM yyyy}")
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.VEHICLEREG, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Vehicle Reg", "", Nothing, 90)
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKDATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Transfer Date", "", Nothing, 90, Nothing, Nothing, "{0:dd MMM yyyy}")
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.VEHICLEREG, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Vehicle Reg", "", Nothing, 90)
 			' The four count columns are Integer with Total summaries, so each one gets a column
 			' sum. "{0:n0}" adds group separators and drops decimals; for example, 1234 shows as
 			' 1,234 in an English culture.
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTITEM_HANDLINGUNITCOUNT, ColumnType.Integer, ColumnSummaryType.Total, AlignmentH.Right, "No of" & vbCrLf & "Handling Units", "", Nothing, 60, Nothing, Nothing, "{0:n0}")
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTITEM_STOCKCAGECOUNT, ColumnType.Integer, ColumnSummaryType.Total, AlignmentH.Right, "No of" & vbCrLf & "Stock Cages", "", Nothing, 60, Nothing, Nothing, "{0:n0}")
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTITEM_DISPATCHPALLETCOUNT, ColumnType.Integer, ColumnSummaryType.Total, AlignmentH.Right, "No of" & vbCrLf & "Dispatch Pallets", "", Nothing, 60, Nothing, Nothing, "{0:n0}")
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTITEM_DELIVERYPALLETCOUNT, ColumnType.Integer, ColumnSummaryType.Total, AlignmentH.Right, "No of" & vbCrLf & "Delivery Pallets", "", Nothing, 60, Nothing, Nothing, "{0:n0}")
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTITEM_HANDLINGUNITCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Handling Units", "", Nothing, 60, Nothing, Nothing, "{0:n0}")
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTITEM_STOCKCAGECOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Stock Cages", "", Nothing, 60, Nothing, Nothing, "{0:n0}")
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTITEM_DISPATCHPALLETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Dispatch Pallets", "", Nothing, 60, Nothing, Nothing, "{0:n0}")
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTITEM_DELIVERYPALLETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Delivery Pallets", "", Nothing, 60, Nothing, Nothing, "{0:n0}")
 			' The order of AddColumn calls is the left-to-right order of the sheet.
-			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTSTATUSNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Status", "", Nothing, 90)
+			grid.AddColumn(DAL.Silos.PickList_List.Fields.PICKLISTSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Status", "", Nothing, 90)
 
-			_report.AddSection(grid, Constants.SpacerType.Standard)
+			_report.AddSection(grid, Constants.SpacerType.Full)
 
 		End Sub
 

@@ -45,14 +45,14 @@ Namespace Global.GALROREN.Common.Reports.PickListItem.Excel
 
 		Private Sub PickListItem_ListGrid()
 			'Grid
-			Dim grid As New GridSection(_report.PageType, _pickListItem_ListCacheItem.Data, AbstractBorderType.BottomWeighted, False, 8)
+			Dim grid As New GridSection(_report.PageType, _pickListItem_ListCacheItem.Data, AbstractBorderType.HorizontalLines, False, 8)
 
-			grid.AddColumn(DAL.Silos.PickListItem_List.Fields.ITEMSTOCKLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Transfer Item")
-			grid.AddColumn(DAL.Silos.PickListItem_List.Fields.FROMSTOCKLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "From Stock Location")
-			grid.AddColumn(DAL.Silos.PickListItem_List.Fields.LASTUPDATEDTEXT, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Last Updated")
-			grid.AddColumn(DAL.Silos.PickListItem_List.Fields.PICKLISTITEMSTATUSNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Status")
+			grid.AddColumn(DAL.Silos.PickListItem_List.Fields.ITEMSTOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Transfer Item")
+			grid.AddColumn(DAL.Silos.PickListItem_List.Fields.FROMSTOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "From Stock Location")
+			grid.AddColumn(DAL.Silos.PickListItem_List.Fields.LASTUPDATEDTEXT, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Last Updated")
+			grid.AddColumn(DAL.Silos.PickListItem_List.Fields.PICKLISTITEMSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Status")
 
-			_report.AddSection(grid, Constants.SpacerType.Standard)
+			_report.AddSection(grid, Constants.SpacerType.Full)
 
 		End Sub
 	End Class

@@ -17,7 +17,7 @@ Namespace Global.GALROREN.Common.Reports.PickListLabel.Custom
 
         Private _report As RalnoRoReport
         Private ReadOnly _reportTitle As String
-        Private ReadOnly _pickListCacheItem As CacheItem
+        Private ReadOnly _pickListCacheItem As Framework.CacheItem
         Private ReadOnly _pickListRef As String
 
         Public ReadOnly Property DocumentFileName As String Implements IReport.DocumentFileName
@@ -60,9 +60,9 @@ Namespace Global.GALROREN.Common.Reports.PickListLabel.Custom
 
         Private Sub DetailsSection()
 
-            _report.AddTextSection(_pickListRef, , AlignmentH.Centre, BorderType.Solid, , , 30)
+            _report.AddTextSection(_pickListRef, , AlignmentH.MiddleCenter, AbstractBorderType.Outer, , , 30)
 
-            Dim listSection As New ListSection(_report.PageType, _pickListCacheItem.Data, Nothing, 20, , ,12, BorderType.Solid, BorderType.Solid)
+            Dim listSection As New ListSection(_report.PageType, _pickListCacheItem.Data, Nothing, 20, , ,12, BorderType.All, BorderType.All)
             With listSection
 
                 Dim col1 As ListSectionColumn = .NewColumn(200, , 20, 30)
@@ -73,11 +73,11 @@ Namespace Global.GALROREN.Common.Reports.PickListLabel.Custom
 
             End With
 
-            _report.AddSection(listSection, SpacerType.Spacer)
+            _report.AddSection(listSection, SpacerType.Full)
 
             ' Code128B covers printable ASCII only. A reference with other characters cannot be
             ' encoded into this 350 by 200 barcode.
-            _report.AddImage(New System.Drawing.Bitmap(New Barcode(_pickListRef, NetBarcode.Type.Code128B, False, 350, 200).GetImage), , RalnoRo.Reporting.Constants.AlignmentH.Centre, , , , , True)
+            _report.AddImage(New System.Drawing.Bitmap(New Barcode(_pickListRef, NetBarcode.Type.Code128B, False, 350, 200).GetImage), , RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, , , , , True)
 
             _report.AddVerticalSpacerSection(1, 50)
 

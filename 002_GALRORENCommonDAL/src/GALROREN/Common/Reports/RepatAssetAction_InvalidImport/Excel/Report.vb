@@ -83,20 +83,20 @@ Namespace Global.GALROREN.Common.Reports.RepatAssetAction_InvalidImport.Excel
                                                                               RalnoRo.Reporting.Constants.AbstractBorderType.None, False, 8, False, Nothing, False, False, "Total", Nothing, Nothing, Nothing, False, Nothing, False, False)
 
             'Add the Columns
-            DataSection.AddColumn(RepatAssetAction_InvalidImport.Fields.ROWNO,
-                                  RalnoRo.Reporting.Constants.ColumnType.NumericNoDecimal, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Center, "Excel" & vbNewLine & "Row No", "", Nothing, 60, Nothing, Nothing, "{0:f0}", False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+            DataSection.AddColumn(DAL.Silos.RepatAssetAction_InvalidImport.Fields.ROWNO,
+                                  RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Excel" & vbNewLine & "Row No", "", Nothing, 60, Nothing, Nothing, "{0:f0}", False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            DataSection.AddColumn(RepatAssetAction_InvalidImport.Fields.ASSETSERIALNO,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Serial No", "", Nothing, 90, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+            DataSection.AddColumn(DAL.Silos.RepatAssetAction_InvalidImport.Fields.ASSETSERIALNO,
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Serial No", "", Nothing, 90, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             ' The column widths add to 450, and the error message takes 300 of them.
-            DataSection.AddColumn(RepatAssetAction_InvalidImport.Fields.ERRORMESSAGE,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Error Message", "", Nothing, 300, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+            DataSection.AddColumn(DAL.Silos.RepatAssetAction_InvalidImport.Fields.ERRORMESSAGE,
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Error Message", "", Nothing, 300, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
-            _report.AddSection(DataSection, RalnoRo.Reporting.Constants.SpacerType.VerticalSmall)
+            _report.AddSection(DataSection, RalnoRo.Reporting.Constants.SpacerType.Short)
 
         End Sub
 

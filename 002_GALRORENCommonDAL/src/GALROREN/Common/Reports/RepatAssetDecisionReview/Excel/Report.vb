@@ -119,88 +119,88 @@ Namespace Global.GALROREN.Common.Reports.RepatAssetDecisionReview.Excel
 
             'Add the Columns
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.ASSETSERIALNO,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Serial No", "", Nothing, 90, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Serial No", "", Nothing, 90, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.LOCATIONNAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Location", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Location", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.OWNERCLIENTNAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Owner", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Owner", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.SHORTREPATASSETACTIONTEXT,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Action Text", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Action Text", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.COMPOSITEREPATASSETDECISIONNAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Repat Decision", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Repat Decision", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             ' vbNewLine splits the header over two lines. The other two-word headers built with it
             ' follow the same rule.
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.ASSETMATCHTYPENAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Check In" & vbNewLine & "Status", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Check In" & vbNewLine & "Status", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.ASSETSTATUSNAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Asset Status", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Asset Status", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.CONSIGNMENTCLIENTNAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Consignment" & vbNewLine & "Client", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Consignment" & vbNewLine & "Client", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.SERVICECONTRACTNAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Service Contract", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Service Contract", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             ' Order numbers use "{0:f0}", which is fixed-point with no decimals, so 1045 shows as
             ' "1045" rather than "1045.00". They are centred and 60 wide, the narrowest columns in
             ' the grid.
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.SALESORDERNO,
-                                  RalnoRo.Reporting.Constants.ColumnType.NumericNoDecimal, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Center, "Consignment" & vbNewLine & "Order", "", Nothing, 60, Nothing, Nothing, "{0:f0}", False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Consignment" & vbNewLine & "Order", "", Nothing, 60, Nothing, Nothing, "{0:f0}", False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             ' This order column and the next one share the same numeric type, format and width as
             ' the consignment order, so the three read alike.
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.TRANSFERFROMSALESORDERNO,
-                                  RalnoRo.Reporting.Constants.ColumnType.NumericNoDecimal, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Center, "Transfer From" & vbNewLine & "Consignment", "", Nothing, 60, Nothing, Nothing, "{0:f0}", False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Transfer From" & vbNewLine & "Consignment", "", Nothing, 60, Nothing, Nothing, "{0:f0}", False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.TRANSFERTOSALESORDERNO,
-                                  RalnoRo.Reporting.Constants.ColumnType.NumericNoDecimal, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Center, "Transfer To" & vbNewLine & "Consignment", "", Nothing, 60, Nothing, Nothing, "{0:f0}", False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Transfer To" & vbNewLine & "Consignment", "", Nothing, 60, Nothing, Nothing, "{0:f0}", False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.ASSETTYPENAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Asset Type", "", Nothing, 90, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Asset Type", "", Nothing, 90, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.ASSETMODELNAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Model", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Model", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.MANUFACTURERNAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Manufacturer", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Manufacturer", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.BADGECLIENTNAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Badge", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Badge", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.LABELCLIENTNAME,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Label", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Label", "", Nothing, 150, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             DataSection.AddColumn(SalesOrderLine_RepatAssetDecisionReviewList.Fields.COMPOSITEREPATASSETDECISIONTEXT,
-                                  RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                  RalnoRo.Reporting.Constants.AlignmentH.Left, "Repat Decision By", "", Nothing, 90, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
+                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None,
+                                  RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Repat Decision By", "", Nothing, 90, Nothing, Nothing, Nothing, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False)
 
             ' The grid is the only section added, followed by a small vertical spacer.
-            _report.AddSection(DataSection, RalnoRo.Reporting.Constants.SpacerType.VerticalSmall)
+            _report.AddSection(DataSection, RalnoRo.Reporting.Constants.SpacerType.Short)
 
         End Sub
 

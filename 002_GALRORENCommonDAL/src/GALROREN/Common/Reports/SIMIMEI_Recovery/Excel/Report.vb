@@ -40,7 +40,7 @@ Public Class Report
     _dBSearchText = DBSearchText
     ' The data layer takes the search text first and the client ID last, the reverse of the
     ' constructor's parameter order.
-    _sIMIMEI_RecoveryListCacheItem = Common.Helpers.APSV.DataLayer.SIMIMEI_RecoveryList.Get(_dBSearchText, _recoveryFromDate, _recoveryToDate, _consignmentClientID)
+    _sIMIMEI_RecoveryListCacheItem = GALROREN.Common.Helpers.APSV.DataLayer.SIMIMEI_RecoveryList.Get(_dBSearchText, _recoveryFromDate, _recoveryToDate, _consignmentClientID)
     ' Throwing here means a constructed report always holds a successful cache item, so
     ' GenerateReport does not check it again.
     If (_sIMIMEI_RecoveryListCacheItem.Success = False) Then
@@ -66,13 +66,13 @@ Public Class Report
 
 #Region " SIMIMEI_RecoveryListGrid "
   Private Sub SIMIMEI_RecoveryListGrid()
-    Dim reportSection As New GridSection(_report.PageType, _sIMIMEI_RecoveryListCacheItem.Data, AbstractBorderType.Both, False, 8, False, Nothing, False, False, "Total")
+    Dim reportSection As New GridSection(_report.PageType, _sIMIMEI_RecoveryListCacheItem.Data, AbstractBorderType.All, False, 8, False, Nothing, False, False, "Total")
 
-    reportSection.AddColumn(DAL.Silos.SIMIMEI_RecoveryList.Fields.CONSIGNMENTCLIENTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Consignment Client", "", Nothing, 250)
-    reportSection.AddColumn(DAL.Silos.SIMIMEI_RecoveryList.Fields.ASSETSERIALNO, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Serial No", "", Nothing, 260)
+    reportSection.AddColumn(DAL.Silos.SIMIMEI_RecoveryList.Fields.CONSIGNMENTCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Consignment Client", "", Nothing, 250)
+    reportSection.AddColumn(DAL.Silos.SIMIMEI_RecoveryList.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Serial No", "", Nothing, 260)
     ' The format prints a two-digit day, the abbreviated month name and a four-digit year.
-    reportSection.AddColumn(DAL.Silos.SIMIMEI_RecoveryList.Fields.RECOVERYDATE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Center, "Recovery Date", "", Nothing, 120, , , "{0:dd MMM yyyy}")
-    reportSection.AddColumn(DAL.Silos.SIMIMEI_RecoveryList.Fields.SIMIMEINO, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "SIM IMEI No", "", Nothing, 300)
+    reportSection.AddColumn(DAL.Silos.SIMIMEI_RecoveryList.Fields.RECOVERYDATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Recovery Date", "", Nothing, 120, , , "{0:dd MMM yyyy}")
+    reportSection.AddColumn(DAL.Silos.SIMIMEI_RecoveryList.Fields.SIMIMEINO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "SIM IMEI No", "", Nothing, 300)
 
     _report.AddSection(reportSection)
   End Sub

@@ -30,7 +30,7 @@ Public Class Report
 
     Private ReadOnly _salesOrder_ListCacheItem As CacheItem
 
-    Public ReadOnly Property DocumentFileName As String = "Consignment Orders Report"
+    Public ReadOnly Property DocumentFileName As String = "Consignment Orders Report" Implements IReport.DocumentFileName
 
     ''' <summary>
     ''' IsChargeable is the only filter that cannot be left empty, so it is always passed to the
@@ -76,56 +76,56 @@ Public Class Report
         ' on the pallet and asset count columns, the ones the report totals. Unloaded weight uses
         ' "{0:###,0.###}", so 12345.5 shows as 12,345.5 and 12000 as 12,000. Order and load
         ' numbers use "{0:f0}", which has no group separator, so 1234 shows as 1234.
-        Dim grid As New RalnoRo.Reporting.Sections.GridSection(_report.PageType, _salesOrder_ListCacheItem.Data, AbstractBorderType.Underline, False, 8, False)
+        Dim grid As New RalnoRo.Reporting.Sections.GridSection(_report.PageType, _salesOrder_ListCacheItem.Data, AbstractBorderType.HorizontalLines, False, 8, False)
 
         'Consignment Order
-        grid.AddColumn(SalesOrder_List.Fields.SALESORDERNO, ColumnType.NumberNoDecPlaces, 0, AlignmentH.Left, "Consignment" & vbCrLf & "Order No", , , 60, , , "{0:f0}")
+        grid.AddColumn(SalesOrder_List.Fields.SALESORDERNO, ColumnType.MaskedColumn, 0, AlignmentH.MiddleLeft, "Consignment" & vbCrLf & "Order No", , , 60, , , "{0:f0}")
         'Consignment Client
-        grid.AddColumn(SalesOrder_List.Fields.CONSIGNMENTCLIENTNAME, , 0, AlignmentH.Left, "Consignment" & vbCrLf & "Client", , , 150)
+        grid.AddColumn(SalesOrder_List.Fields.CONSIGNMENTCLIENTNAME, , 0, AlignmentH.MiddleLeft, "Consignment" & vbCrLf & "Client", , , 150)
         'Originator
-        grid.AddColumn(SalesOrder_List.Fields.ORIGINATORCLIENTNAME, , 0, AlignmentH.Left, "Originator", , , 150)
+        grid.AddColumn(SalesOrder_List.Fields.ORIGINATORCLIENTNAME, , 0, AlignmentH.MiddleLeft, "Originator", , , 150)
         'Repat From
-        grid.AddColumn(SalesOrder_List.Fields.REPATRIATEDFROMCLIENTNAME, , 0, AlignmentH.Left, "Repatriated" & vbCrLf & "From Client", , , 150)
+        grid.AddColumn(SalesOrder_List.Fields.REPATRIATEDFROMCLIENTNAME, , 0, AlignmentH.MiddleLeft, "Repatriated" & vbCrLf & "From Client", , , 150)
         'Delivery Location
-        grid.AddColumn(SalesOrder_List.Fields.LOCATIONNAME, , 0, AlignmentH.Left, "Delivery" & vbCrLf & "Location", , , 120)
+        grid.AddColumn(SalesOrder_List.Fields.LOCATIONNAME, , 0, AlignmentH.MiddleLeft, "Delivery" & vbCrLf & "Location", , , 120)
         'Consignment Order Type
-        grid.AddColumn(SalesOrder_List.Fields.SALESORDERTYPENAME, , 0, AlignmentH.Left, "Consignment" & vbCrLf & "Order Type", , , 150)
+        grid.AddColumn(SalesOrder_List.Fields.SALESORDERTYPENAME, , 0, AlignmentH.MiddleLeft, "Consignment" & vbCrLf & "Order Type", , , 150)
         'Load No
-        grid.AddColumn(SalesOrder_List.Fields.LOADNO, ColumnType.NumberNoDecPlaces, 0, AlignmentH.Right, "Load No", , , 60, , , "{0:f0}")
+        grid.AddColumn(SalesOrder_List.Fields.LOADNO, ColumnType.MaskedColumn, 0, AlignmentH.MiddleRight, "Load No", , , 60, , , "{0:f0}")
         'Transport Chargeable?
-        grid.AddColumn(SalesOrder_List.Fields.ISCHARGEABLE, ColumnType.Bit, 0, AlignmentH.Center, "Transport" & vbCrLf & "Chargeable?", , , 90)
+        grid.AddColumn(SalesOrder_List.Fields.ISCHARGEABLE, ColumnType.CheckboxColumn, 0, AlignmentH.MiddleCenter, "Transport" & vbCrLf & "Chargeable?", , , 90)
         'Order Date
-        grid.AddColumn(SalesOrder_List.Fields.ORDERDATE, , 0, AlignmentH.Center, "Order Date", , , 120, , , "{0:dd MMM yyyy}")
+        grid.AddColumn(SalesOrder_List.Fields.ORDERDATE, , 0, AlignmentH.MiddleCenter, "Order Date", , , 120, , , "{0:dd MMM yyyy}")
         'Scheduled Pickup Date
-        grid.AddColumn(SalesOrder_List.Fields.SCHEDULEDCOLLECTIONDATE, , 0, AlignmentH.Center, "Scheduled" & vbCrLf & "Pickup Date", , , 90, , , "{0:dd MMM yyyy}")
+        grid.AddColumn(SalesOrder_List.Fields.SCHEDULEDCOLLECTIONDATE, , 0, AlignmentH.MiddleCenter, "Scheduled" & vbCrLf & "Pickup Date", , , 90, , , "{0:dd MMM yyyy}")
         'Arrival Date
-        grid.AddColumn(SalesOrder_List.Fields.COMPOSITEDELIVERYDATE, , 0, AlignmentH.Center, "Arrival Date", , , 90, , , "{0:dd MMM yyyy}")
+        grid.AddColumn(SalesOrder_List.Fields.COMPOSITEDELIVERYDATE, , 0, AlignmentH.MiddleCenter, "Arrival Date", , , 90, , , "{0:dd MMM yyyy}")
         'Weighbridge Ticket
-        grid.AddColumn(SalesOrder_List.Fields.WEIGHBRIDGETICKETNAME, , 0, AlignmentH.Left, "Receipt" & vbCrLf & "Ref No", , , 120)
+        grid.AddColumn(SalesOrder_List.Fields.WEIGHBRIDGETICKETNAME, , 0, AlignmentH.MiddleLeft, "Receipt" & vbCrLf & "Ref No", , , 120)
         'Unloaded Weight (kg)
-        grid.AddColumn(SalesOrder_List.Fields.UNLOADEDWEIGHT, ColumnType.NumberNoDecPlaces, 0, AlignmentH.Right, "Unloaded" & vbCrLf & "Weight (kg)", , , 90, , , "{0:###,0.###}")
+        grid.AddColumn(SalesOrder_List.Fields.UNLOADEDWEIGHT, ColumnType.MaskedColumn, 0, AlignmentH.MiddleRight, "Unloaded" & vbCrLf & "Weight (kg)", , , 90, , , "{0:###,0.###}")
         'Invoice Requirement
-        grid.AddColumn(SalesOrder_List.Fields.CLIENTINVOICEGROUPTYPENAME, , 0, AlignmentH.Left, "Invoice" & vbCrLf & "Requirement", , , 90)
+        grid.AddColumn(SalesOrder_List.Fields.CLIENTINVOICEGROUPTYPENAME, , 0, AlignmentH.MiddleLeft, "Invoice" & vbCrLf & "Requirement", , , 90)
         'Invoice Group
-        grid.AddColumn(SalesOrder_List.Fields.CLIENTINVOICEGROUPNAME, , 0, AlignmentH.Left, "Invoice Group", , , 90)
+        grid.AddColumn(SalesOrder_List.Fields.CLIENTINVOICEGROUPNAME, , 0, AlignmentH.MiddleLeft, "Invoice Group", , , 90)
         'Expected No of Pallets
-        grid.AddColumn(SalesOrder_List.Fields.EXPECTEDPALLETCOUNT, ColumnType.NumberNoDecPlaces, 1, AlignmentH.Right, "Expected" & vbCrLf & "No of Pallets", , , 70, , , "{0:n0}")
+        grid.AddColumn(SalesOrder_List.Fields.EXPECTEDPALLETCOUNT, ColumnType.MaskedColumn, 1, AlignmentH.MiddleRight, "Expected" & vbCrLf & "No of Pallets", , , 70, , , "{0:n0}")
         'No of Pallets
-        grid.AddColumn(SalesOrder_List.Fields.DELIVERYPALLETCOUNT, ColumnType.NumberNoDecPlaces, 1, AlignmentH.Right, "No of" & vbCrLf & "Pallets", , , 60, , , "{0:n0}")
+        grid.AddColumn(SalesOrder_List.Fields.DELIVERYPALLETCOUNT, ColumnType.MaskedColumn, 1, AlignmentH.MiddleRight, "No of" & vbCrLf & "Pallets", , , 60, , , "{0:n0}")
         'Assets Checked In
-        grid.AddColumn(SalesOrder_List.Fields.SALESORDERLINECHECKEDINCOUNT, ColumnType.NumberNoDecPlaces, 1, AlignmentH.Right, "Checked" & vbCrLf & "In Assets", , , 60, , , "{0:n0}")
+        grid.AddColumn(SalesOrder_List.Fields.SALESORDERLINECHECKEDINCOUNT, ColumnType.MaskedColumn, 1, AlignmentH.MiddleRight, "Checked" & vbCrLf & "In Assets", , , 60, , , "{0:n0}")
         'Original Expected No of Assets
-        grid.AddColumn(SalesOrder_List.Fields.SALESORDERLINEALLORIGINALASSETCOUNT, ColumnType.NumberNoDecPlaces, 1, AlignmentH.Right, "Original" & vbCrLf & "Expected Assets", , , 60, , , "{0:n0}")
+        grid.AddColumn(SalesOrder_List.Fields.SALESORDERLINEALLORIGINALASSETCOUNT, ColumnType.MaskedColumn, 1, AlignmentH.MiddleRight, "Original" & vbCrLf & "Expected Assets", , , 60, , , "{0:n0}")
         'Non-Conforming?
-        grid.AddColumn(SalesOrder_List.Fields.ISNONCONFORMING, ColumnType.Bit, 0, AlignmentH.Center, "Non-" & vbCrLf & "Conforming?", , , 90)
+        grid.AddColumn(SalesOrder_List.Fields.ISNONCONFORMING, ColumnType.CheckboxColumn, 0, AlignmentH.MiddleCenter, "Non-" & vbCrLf & "Conforming?", , , 90)
         'Order Notes
-        grid.AddColumn(SalesOrder_List.Fields.SHORTORDERNOTES, , 0, AlignmentH.Left, "Order Notes", , , 200)
+        grid.AddColumn(SalesOrder_List.Fields.SHORTORDERNOTES, , 0, AlignmentH.MiddleLeft, "Order Notes", , , 200)
         'Order Status
-        grid.AddColumn(SalesOrder_List.Fields.SALESORDERSTATUSNAME, , 0, AlignmentH.Left, "Order Status", , , 150)
+        grid.AddColumn(SalesOrder_List.Fields.SALESORDERSTATUSNAME, , 0, AlignmentH.MiddleLeft, "Order Status", , , 150)
 
 
         ' The grid is added only after every column is defined.
-        _report.AddSection(grid, SpacerType.CommonSpacer)
+        _report.AddSection(grid, SpacerType.Full)
     End Sub
 
 #End Region

@@ -21,7 +21,7 @@ Namespace Global.GALROREN.Common.Reports.SalesOrderLine_CheckInChanges.Excel
         Private ReadOnly _checkedInDateTo As Date?
         Private ReadOnly _isServiceContractDiff As Boolean
         Private ReadOnly _salesOrderLine_CheckInChangeListCacheItem As DAL.Framework.CacheItem
-        Public ReadOnly Property DocumentFileName As String = "Check In Differences Report"
+        Public ReadOnly Property DocumentFileName As String = "Check In Differences Report" Implements IReport.DocumentFileName
 
 
         Public Sub New(ConsignmentClientID As Integer?, SalesOrderID As Integer?, CheckedInDateFrom As Date?, CheckedInDateTo As Date?, IsServiceContractDiff As Boolean)
@@ -44,7 +44,7 @@ Namespace Global.GALROREN.Common.Reports.SalesOrderLine_CheckInChanges.Excel
         Public Function GenerateReport() As RalnoRoReport Implements IReport.GenerateReport
             ' Each call builds a new report and replaces _report. The grid method reads
             ' _report.PageType, so this assignment must come before it.
-            _report = New RalnoRoReport(PageType:=A4_Landscape, ReportDataView:=_salesOrderLine_CheckInChangeListCacheItem.Data)
+            _report = New RalnoRoReport(PageType:=A4_Landscape, mainDataSource:=_salesOrderLine_CheckInChangeListCacheItem.Data)
             SalesOrderLine_CheckInChangeListGrid()
             Return _report
         End Function
@@ -59,98 +59,98 @@ Namespace Global.GALROREN.Common.Reports.SalesOrderLine_CheckInChanges.Excel
         Private Sub SalesOrderLine_CheckInChangeListGrid()
             ' The grid uses the same data view as the report. Subtotals are turned off, and
             ' borders are not drawn on blank cells.
-            Dim reportSection As GridSection = New GridSection(printPageType:=_report.PageType, reportData:=_salesOrderLine_CheckInChangeListCacheItem.Data, border:=AbstractBorderType.None, applyBorderToBlankCell:=False, fontHeight:=8, showSubTotal:=False, summaryFieldText:="Total")
+            Dim reportSection As GridSection = New GridSection(pageType:=_report.PageType, dataSource:=_salesOrderLine_CheckInChangeListCacheItem.Data, borders:=AbstractBorderType.None, applyBorderToBlankCell:=False, fontSize:=8, showSubTotal:=False, aggregateLeftHandSideText:="Total")
 
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.ASSETSERIALNO,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Serial No",
-                                    PrintWidth:=90)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.ASSETSERIALNO,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Serial No",
+                                    width:=90)
             ' The "{0:f0}" format prints no decimal places, so an order number held as 1234.0
             ' shows as "1234".
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.SALESORDERNO,
-                                    ColumnType:=[Integer],
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Consignment" & vbCrLf & "Order No",
-                                    PrintWidth:=90,
-                                    fieldFormat:="{0:f0}")
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.CONSIGNMENTCLIENTNAME,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Consignment" & vbCrLf & "Client",
-                                    PrintWidth:=200)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.SALESORDERNO,
+                                    ColumnType:=MaskedColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Consignment" & vbCrLf & "Order No",
+                                    width:=90,
+                                    format:="{0:f0}")
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.CONSIGNMENTCLIENTNAME,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Consignment" & vbCrLf & "Client",
+                                    width:=200)
             ' The format gives a two-digit day, the abbreviated month name and a four-digit year.
             ' The cell is centred in its 120-wide column.
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.CHECKEDINDATE,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Center,
-                                    headerText:="Check In" & vbCrLf & "Date",
-                                    PrintWidth:=120,
-                                    fieldFormat:="{0:dd MMM yyyy}")
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.ASSETSTATUSNAME,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Asset" & vbCrLf & "Status",
-                                    PrintWidth:=180)
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.ORIGINALASSETTYPENAME,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Original" & vbCrLf & "Asset Type",
-                                    PrintWidth:=160)
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.ORIGINALASSETMODELNAME,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Original" & vbCrLf & "Model",
-                                    PrintWidth:=160)
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.ORIGINALMANUFACTURERNAME,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Original" & vbCrLf & "Manufacturer",
-                                    PrintWidth:=160)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.CHECKEDINDATE,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleCenter,
+                                    caption:="Check In" & vbCrLf & "Date",
+                                    width:=120,
+                                    format:="{0:dd MMM yyyy}")
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.ASSETSTATUSNAME,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Asset" & vbCrLf & "Status",
+                                    width:=180)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.ORIGINALASSETTYPENAME,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Original" & vbCrLf & "Asset Type",
+                                    width:=160)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.ORIGINALASSETMODELNAME,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Original" & vbCrLf & "Model",
+                                    width:=160)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.ORIGINALMANUFACTURERNAME,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Original" & vbCrLf & "Manufacturer",
+                                    width:=160)
             ' The year is right-aligned with no decimals, unlike the order number, which is
             ' left-aligned. The checked-in year column below repeats this setup so the two can be
             ' compared.
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.ORIGINALMANUFACTUREYEAR,
-                                    ColumnType:=[Integer],
-                                    ColumnHorizontalAlignment:=Right,
-                                    headerText:="Original" & vbCrLf & "Year of Manufacture",
-                                    PrintWidth:=120,
-                                    fieldFormat:="{0:f0}")
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.ORIGINALSERVICECONTRACTNAME,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Original" & vbCrLf & "Service Contract",
-                                    PrintWidth:=160)
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.ASSETTYPENAME,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Checked In" & vbCrLf & "Asset Type",
-                                    PrintWidth:=160)
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.ASSETMODELNAME,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Checked In" & vbCrLf & "Model",
-                                    PrintWidth:=160)
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.MANUFACTURERNAME,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Checked In" & vbCrLf & "Manufacturer",
-                                    PrintWidth:=160)
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.MANUFACTUREYEAR,
-                                    ColumnType:=[Integer],
-                                    ColumnHorizontalAlignment:=Right,
-                                    headerText:="Checked In" & vbCrLf & "Year of Manufacture",
-                                    PrintWidth:=120,
-                                    fieldFormat:="{0:f0}")
-            reportSection.AddColumn(fieldName:=Silos.SalesOrderLine_CheckInChangeList.Fields.SERVICECONTRACTNAME,
-                                    ColumnType:=Text,
-                                    ColumnHorizontalAlignment:=Left,
-                                    headerText:="Checked In" & vbCrLf & "Service Contract",
-                                    PrintWidth:=160)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.ORIGINALMANUFACTUREYEAR,
+                                    ColumnType:=MaskedColumn,
+                                    alignment:=MiddleRight,
+                                    caption:="Original" & vbCrLf & "Year of Manufacture",
+                                    width:=120,
+                                    format:="{0:f0}")
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.ORIGINALSERVICECONTRACTNAME,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Original" & vbCrLf & "Service Contract",
+                                    width:=160)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.ASSETTYPENAME,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Checked In" & vbCrLf & "Asset Type",
+                                    width:=160)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.ASSETMODELNAME,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Checked In" & vbCrLf & "Model",
+                                    width:=160)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.MANUFACTURERNAME,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Checked In" & vbCrLf & "Manufacturer",
+                                    width:=160)
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.MANUFACTUREYEAR,
+                                    ColumnType:=MaskedColumn,
+                                    alignment:=MiddleRight,
+                                    caption:="Checked In" & vbCrLf & "Year of Manufacture",
+                                    width:=120,
+                                    format:="{0:f0}")
+            reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.SERVICECONTRACTNAME,
+                                    ColumnType:=TextColumn,
+                                    alignment:=MiddleLeft,
+                                    caption:="Checked In" & vbCrLf & "Service Contract",
+                                    width:=160)
 
             ' A spacer follows the grid, so any section added after it starts separated from the
             ' table.
-            _report.AddSection(ReportSection:=reportSection, SpacerType:=AfterSection)
+            _report.AddSection(section:=reportSection, SpacerType:=Full)
         End Sub
     End Class
 End Namespace

@@ -81,38 +81,38 @@ Namespace Global.GALROREN.Common.Reports.SalesOrderLine_ForeignAssetConfirmedBre
 		Private Sub SalesOrderLine_ForeignAssetConfirmedListGrid()
 
 			' The grid binds to the same Data as the report.
-			Dim _Grid As New Sections.GridSection(_report.PageType, _salesOrderLine_ForeignAssetConfirmedListCacheItem.Data, Constants.AbstractBorderType.TopAndBottom, False, 8)
+			Dim _Grid As New Sections.GridSection(_report.PageType, _salesOrderLine_ForeignAssetConfirmedListCacheItem.Data, Constants.AbstractBorderType.HorizontalLines, False, 8)
 
 			' Columns appear in the order they are added. Moving a line here moves the column in
 			' the output.
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.ASSETSERIALNO, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Serial No", columnWidth:=90, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.LOCATIONNAME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Location", columnWidth:=90, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.ASSETSERIALNO, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Serial No", width:=90, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.LOCATIONNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Location", width:=90, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
 			' vbCrLf splits the header over two lines, which lets a long title sit in a narrow
 			' column.
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.FOREIGNASSETSTATUSNAME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Foreign Asset" & vbCrLf & "Status", columnWidth:=150, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.FOREIGNASSETSTATUSNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Foreign Asset" & vbCrLf & "Status", width:=150, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
 			' The column is typed as Text, but the format string still renders the value as day,
 			' short month name, four-digit year and 24-hour time.
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.FOREIGNASSETORIGINATORCLIENTEMAILSENTDATETIME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Email Sent" & vbCrLf & "Date/Time", columnWidth:=90, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Center, format:="{0:dd MMM yyyy HH:mm}")
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.CONSIGNMENTCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Consignment" & vbCrLf & "Client", columnWidth:=150, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.FOREIGNASSETORIGINATORCLIENTEMAILSENTDATETIME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Email Sent" & vbCrLf & "Date/Time", width:=90, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, format:="{0:dd MMM yyyy HH:mm}")
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.CONSIGNMENTCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Consignment" & vbCrLf & "Client", width:=150, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
 			' f0 prints the number with no decimals and no thousands separator, so 1234.0 shows as
 			' 1234.
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.SALESORDERNO, RalnoRo.Reporting.Constants.ColumnType.Number, headerTitle:="Consignment" & vbCrLf & "Order No", columnWidth:=60, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Right, format:="{0:f0}")
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.ORIGINATORCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Originator", columnWidth:=150, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.SALESORDERNO, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, caption:="Consignment" & vbCrLf & "Order No", width:=60, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleRight, format:="{0:f0}")
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.ORIGINATORCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Originator", width:=150, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
 			' This format has no time part, so only the date is shown.
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.COMPOSITEDELIVERYDATE, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Arrival" & vbCrLf & "Date", columnWidth:=90, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Center, format:="{0:dd MMM yyyy}")
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.ASSETTYPENAME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Asset Type", columnWidth:=90, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.ASSETMODELNAME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Model", columnWidth:=150, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.MANUFACTURERNAME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Manufacturer", columnWidth:=150, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.MODULESERIALNO, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Module" & vbCrLf & "Serial No", columnWidth:=120, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.BADGECLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Badge", columnWidth:=150, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.LABELCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Label", columnWidth:=150, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.MANUFACTURERSERIALNO, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Manufacturer" & vbCrLf & "Serial / GUID", columnWidth:=120, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Left)
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.MANUFACTUREYEAR, RalnoRo.Reporting.Constants.ColumnType.Number, headerTitle:="Manufacture Year", columnWidth:=60, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Right, format:="{0:f0}")
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.DISPATCHAPPROVEDDATETIME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Dispatch" & vbCrLf & "Approved Date/Time", columnWidth:=90, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Center, format:="{0:dd MMM yyyy HH:mm}")
-			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.DESTRUCTIONAPPROVEDDATETIME, RalnoRo.Reporting.Constants.ColumnType.Text, headerTitle:="Destruction" & vbCrLf & "Approved Date/Time", columnWidth:=90, alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Center, format:="{0:dd MMM yyyy HH:mm}")
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.COMPOSITEDELIVERYDATE, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Arrival" & vbCrLf & "Date", width:=90, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, format:="{0:dd MMM yyyy}")
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.ASSETTYPENAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Asset Type", width:=90, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.ASSETMODELNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Model", width:=150, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.MANUFACTURERNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Manufacturer", width:=150, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.MODULESERIALNO, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Module" & vbCrLf & "Serial No", width:=120, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.BADGECLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Badge", width:=150, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.LABELCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Label", width:=150, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.MANUFACTURERSERIALNO, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Manufacturer" & vbCrLf & "Serial / GUID", width:=120, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft)
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.MANUFACTUREYEAR, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, caption:="Manufacture Year", width:=60, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleRight, format:="{0:f0}")
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.DISPATCHAPPROVEDDATETIME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Dispatch" & vbCrLf & "Approved Date/Time", width:=90, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, format:="{0:dd MMM yyyy HH:mm}")
+			_Grid.AddColumn(SalesOrderLine_ForeignAssetConfirmedList.Fields.DESTRUCTIONAPPROVEDDATETIME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, caption:="Destruction" & vbCrLf & "Approved Date/Time", width:=90, alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, format:="{0:dd MMM yyyy HH:mm}")
 
 
-			_report.AddSection(_Grid, Constants.SpacerType.Small)
+			_report.AddSection(_Grid, Constants.SpacerType.Short)
 
 		End Sub
 #End Region

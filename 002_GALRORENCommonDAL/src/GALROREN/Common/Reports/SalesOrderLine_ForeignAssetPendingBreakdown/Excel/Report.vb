@@ -73,26 +73,26 @@ Namespace Global.GALROREN.Common.Reports.SalesOrderLine_ForeignAssetPendingBreak
         Private Sub SalesOrderLine_ForeignAssetPendingListGrid()
 
             Dim gs As New GridSection(_report.PageType, _salesOrderLine_ForeignAssetPendingListCacheItem.Data, AbstractBorderType.All, False, 8, False, Nothing, False, False, "Total")
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.ASSETSERIALNO, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Serial No",,,90)
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.LOCATIONNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Location",,,90)
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.FOREIGNASSETSTATUSNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Foreign Asset" & vbCrLf & "Status",,,150)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Serial No",,,90)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.LOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Location",,,90)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.FOREIGNASSETSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Foreign Asset" & vbCrLf & "Status",,,150)
             ' vbCrLf puts the header on two lines. The pattern prints a two-digit day, short month
             ' name, four-digit year and 24-hour time.
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.FOREIGNASSETCONSIGNMENTCLIENTEMAILSENTDATETIME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Right, "Email Sent" & vbCrLf & "Date/Time",,, 90, ,,"{0:dd MMM yyyy HH:mm}")
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.CONSIGNMENTCLIENTNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Consignment" & vbCrLf & "Client",,, 150)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.FOREIGNASSETCONSIGNMENTCLIENTEMAILSENTDATETIME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Email Sent" & vbCrLf & "Date/Time",,, 90, ,,"{0:dd MMM yyyy HH:mm}")
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.CONSIGNMENTCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Consignment" & vbCrLf & "Client",,, 150)
             ' f0 prints the number with no decimals, so 1234.0 shows as 1234.
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.SALESORDERNO, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Center, "Consignment" & vbCrLf & "Order No",,,90,,,"{0:f0}")
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.ORIGINATORCLIENTNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Originator",,, 150)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.SALESORDERNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Consignment" & vbCrLf & "Order No",,,90,,,"{0:f0}")
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.ORIGINATORCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Originator",,, 150)
             ' Same date pattern as the email column, without the time.
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.COMPOSITEDELIVERYDATE, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Right, "Arrival" & vbCrLf & "Date",,, 90, ,,"{0:dd MMM yyyy}")
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.ASSETTYPENAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Asset Type",,,90)
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.ASSETMODELNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Model",,,150)
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.MANUFACTURERNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Manufacturer",,,150)
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.MODULESERIALNO, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Module" & vbCrLf & "Serial No",,,120)
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.BADGECLIENTNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Badge",,,150)
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.LABELCLIENTNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Label",,,150)
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.MANUFACTURERSERIALNO, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Manufacturer" & vbCrLf & "Serial / GUID",,,120)
-            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.MANUFACTUREYEAR, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Center, "Year of" & vbCrLf & "Manufacture",,,90,,,"{0:f0}")
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.COMPOSITEDELIVERYDATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Arrival" & vbCrLf & "Date",,, 90, ,,"{0:dd MMM yyyy}")
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.ASSETTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Type",,,90)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.ASSETMODELNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Model",,,150)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.MANUFACTURERNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Manufacturer",,,150)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.MODULESERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Module" & vbCrLf & "Serial No",,,120)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.BADGECLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Badge",,,150)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.LABELCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Label",,,150)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.MANUFACTURERSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Manufacturer" & vbCrLf & "Serial / GUID",,,120)
+            gs.AddColumn(SalesOrderLine_ForeignAssetPendingList.Fields.MANUFACTUREYEAR, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Year of" & vbCrLf & "Manufacture",,,90,,,"{0:f0}")
 
             _report.AddSection(gs)
 

@@ -66,17 +66,17 @@ Namespace Global.GALROREN.Common.Reports.SalesOrderLine_InvalidImport.Excel
             Dim gs As New GridSection(_report.PageType, _salesOrderLine_InvalidImportCacheItem.Data, AbstractBorderType.All, False, 8, False, Nothing, False, False, "Total")
             ' ROWNO ties each line back to its row in the imported spreadsheet. f0 drops decimals,
             ' so 17.0 prints as 17.
-            gs.AddColumn(SalesOrderLine_InvalidImport.Fields.ROWNO, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Center, "Excel" & vbCrLf & "Row No",,,60,,,"{0:f0}")
-            gs.AddColumn(SalesOrderLine_InvalidImport.Fields.ASSETSERIALNO, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Serial No",,,90)
-            gs.AddColumn(SalesOrderLine_InvalidImport.Fields.SERVICECONTRACTNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Service" & vbCrLf & "Contract",,,150)
-            gs.AddColumn(SalesOrderLine_InvalidImport.Fields.SUGGESTEDOWNERCLIENTNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Suggested Owner",,,150)
-            gs.AddColumn(SalesOrderLine_InvalidImport.Fields.ASSETTYPENAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Asset Type", , , 90)
-            gs.AddColumn(SalesOrderLine_InvalidImport.Fields.ASSETMODELNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Model",,,150)
-            gs.AddColumn(SalesOrderLine_InvalidImport.Fields.MANUFACTURERNAME, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Manufacturer",,,150)
-            gs.AddColumn(SalesOrderLine_InvalidImport.Fields.MANUFACTUREYEAR, ColumnType.Numeric, ColumnSummaryType.None, AlignmentH.Center, "Year of" & vbCrLf & "Manufacture",,,60,,,"{0:f0}")
-            gs.AddColumn(SalesOrderLine_InvalidImport.Fields.CLIENTPALLETREF, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Client" & vbCrLf & "Pallet Ref",,,90)
+            gs.AddColumn(DAL.Silos.SalesOrderLine_InvalidImport.Fields.ROWNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Excel" & vbCrLf & "Row No",,,60,,,"{0:f0}")
+            gs.AddColumn(DAL.Silos.SalesOrderLine_InvalidImport.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Serial No",,,90)
+            gs.AddColumn(DAL.Silos.SalesOrderLine_InvalidImport.Fields.SERVICECONTRACTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Service" & vbCrLf & "Contract",,,150)
+            gs.AddColumn(DAL.Silos.SalesOrderLine_InvalidImport.Fields.SUGGESTEDOWNERCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Suggested Owner",,,150)
+            gs.AddColumn(DAL.Silos.SalesOrderLine_InvalidImport.Fields.ASSETTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Type", , , 90)
+            gs.AddColumn(DAL.Silos.SalesOrderLine_InvalidImport.Fields.ASSETMODELNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Model",,,150)
+            gs.AddColumn(DAL.Silos.SalesOrderLine_InvalidImport.Fields.MANUFACTURERNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Manufacturer",,,150)
+            gs.AddColumn(DAL.Silos.SalesOrderLine_InvalidImport.Fields.MANUFACTUREYEAR, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Year of" & vbCrLf & "Manufacture",,,60,,,"{0:f0}")
+            gs.AddColumn(DAL.Silos.SalesOrderLine_InvalidImport.Fields.CLIENTPALLETREF, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Client" & vbCrLf & "Pallet Ref",,,90)
             ' The error text gets the widest column, 300 against at most 150 elsewhere.
-            gs.AddColumn(SalesOrderLine_InvalidImport.Fields.ERRORMESSAGE, ColumnType.Text, ColumnSummaryType.None, AlignmentH.Left, "Error Message",,,300)
+            gs.AddColumn(DAL.Silos.SalesOrderLine_InvalidImport.Fields.ERRORMESSAGE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Error Message",,,300)
 
             _report.AddSection(gs)
 

@@ -101,40 +101,40 @@ Namespace Global.GALROREN.Common.Reports.SalesOrderLine_MoreWorkReq.Excel
         Private Sub SalesOrderLine_MoreWorkReqGrid()
 
             ' Bound to the same data set as the report, so every row fetched becomes a grid row.
-            Dim gs = New GridSection(_report.PageType, _salesOrderLine_MoreWorkReqCacheItem.Data, AbstractBorderType.Outline, , 8, False)
+            Dim gs = New GridSection(_report.PageType, _salesOrderLine_MoreWorkReqCacheItem.Data, AbstractBorderType.Outer, , 8, False)
 
             ' Columns appear in the sheet in the order they are added, so reordering these lines
             ' reorders the columns.
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.ASSETSERIALNO, ColumnType.text, , AlignmentH.Left, "Serial No",, , fixedWidth:=90)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.LOCATIONNAME, ColumnType.text, , AlignmentH.Left, "Location",, , fixedWidth:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.ASSETSERIALNO, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Serial No",, , width:=90)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.LOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Location",, , width:=150)
             ' vbCrLf splits the header over two lines, which keeps long headers inside the fixed
             ' column width.
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.INSTOCKSTOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.text, , AlignmentH.Left, "Stock" & vbCrLf & "Location",, , fixedWidth:=150)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.INSTOCKHANDLINGUNITSTOCKLOCATIONNAME, ColumnType.text, , AlignmentH.Left, "Handling" & vbCrLf & "Unit",, , fixedWidth:=150)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.INSTOCKSTOCKLOCATIONNAME, ColumnType.text, , AlignmentH.Left, "Stock Item" & vbCrLf & "Ref",, , fixedWidth:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.INSTOCKSTOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Stock" & vbCrLf & "Location",, , width:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.INSTOCKHANDLINGUNITSTOCKLOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Handling" & vbCrLf & "Unit",, , width:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.INSTOCKSTOCKLOCATIONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Stock Item" & vbCrLf & "Ref",, , width:=150)
             ' Numeric and right-aligned so layers line up, and "{0:f0}" drops decimals, e.g. 3.0
             ' shows as "3".
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.INSTOCKSTOCKLOCATIONNO, ColumnType.number, , AlignmentH.Right, "Layer",, , fixedWidth:=60, numericFormat:="{0:f0}")
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.CONSIGNMENTCLIENTNAME, ColumnType.text, , AlignmentH.Left, "Consignment" & vbCrLf & "Client",, , fixedWidth:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.INSTOCKSTOCKLOCATIONNO, ColumnType.MaskedColumn, , AlignmentH.MiddleRight, "Layer",, , width:=60, format:="{0:f0}")
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.CONSIGNMENTCLIENTNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Consignment" & vbCrLf & "Client",, , width:=150)
             ' The header shows that this column can hold a suggested owner as well as an actual
             ' one.
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.COMPOSITEOWNERCLIENTNAME, ColumnType.text, , AlignmentH.Left, "Owner" & vbCrLf & "(or Suggested)",, , fixedWidth:=150)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.ASSETMATCHTYPENAME, ColumnType.text, , AlignmentH.Left, "Check In" & vbCrLf & "Status",, , fixedWidth:=150)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.ASSETSTATUSNAME, ColumnType.text, , AlignmentH.Left, "Asset" & vbCrLf & "Status",, , fixedWidth:=150)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.WORKFLOWTYPENAME, ColumnType.text, , AlignmentH.Left, "Workflow",, , fixedWidth:=120)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.SERVICECONTRACTNAME, ColumnType.text, , AlignmentH.Left, "Service Contract",, , fixedWidth:=120)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.RETURNREASONNAME, ColumnType.text, , AlignmentH.Left, "Return" & vbCrLf & "Reason",, , fixedWidth:=160)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.ASSETTYPENAME, ColumnType.text, , AlignmentH.Left, "Asset" & vbCrLf & "Type",, , fixedWidth:=90)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.ASSETMODELNAME, ColumnType.text, , AlignmentH.Left, "Model",, , fixedWidth:=150)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.MODELGROUPNAME, ColumnType.text, , AlignmentH.Left, "Model" & vbCrLf & "Group",, , fixedWidth:=150)
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.MANUFACTURERNAME, ColumnType.text, , AlignmentH.Left, "Manufacturer",, , fixedWidth:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.COMPOSITEOWNERCLIENTNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Owner" & vbCrLf & "(or Suggested)",, , width:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.ASSETMATCHTYPENAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Check In" & vbCrLf & "Status",, , width:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.ASSETSTATUSNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Asset" & vbCrLf & "Status",, , width:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.WORKFLOWTYPENAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Workflow",, , width:=120)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.SERVICECONTRACTNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Service Contract",, , width:=120)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.RETURNREASONNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Return" & vbCrLf & "Reason",, , width:=160)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.ASSETTYPENAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Asset" & vbCrLf & "Type",, , width:=90)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.ASSETMODELNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Model",, , width:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.MODELGROUPNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Model" & vbCrLf & "Group",, , width:=150)
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.MANUFACTURERNAME, ColumnType.TextColumn, , AlignmentH.MiddleLeft, "Manufacturer",, , width:=150)
             ' "{0:dd MMM yyyy}" shows a two-digit day, abbreviated month name and four-digit year,
             ' centred in the column.
-            gs.AddColumn(Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.CHECKEDINDATE, ColumnType.text, , AlignmentH.Center, "Checked In" & vbCrLf & "Date",, , fixedWidth:=90, numericFormat:="{0:dd MMM yyyy}")
+            gs.AddColumn(GALROREN.Common.DAL.Silos.SalesOrderLine_MoreWorkReq.Fields.CHECKEDINDATE, ColumnType.TextColumn, , AlignmentH.MiddleCenter, "Checked In" & vbCrLf & "Date",, , width:=90, format:="{0:dd MMM yyyy}")
 
             ' Added only after every column is defined, so the section goes in complete, followed
             ' by a large spacer.
-            _report.AddSection(gs, SpacerType.Large)
+            _report.AddSection(gs, SpacerType.Full)
 
         End Sub
 

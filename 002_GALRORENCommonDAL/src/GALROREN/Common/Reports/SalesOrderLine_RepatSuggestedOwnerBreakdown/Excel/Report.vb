@@ -86,55 +86,55 @@ Namespace Global.GALROREN.Common.Reports.SalesOrderLine_RepatSuggestedOwnerBreak
         Private Sub SalesOrderLine_RepatListGrid()
 
             Dim section = New RalnoRo.Reporting.Sections.GridSection(_report.PageType, _salesOrderLine_RepatListCacheItem.Data,
-                                                                         RalnoRo.Reporting.Constants.AbstractBorderType.Bordered, False, 8, False, Nothing, False, False, "Total",
+                                                                         RalnoRo.Reporting.Constants.AbstractBorderType.All, False, 8, False, Nothing, False, False, "Total",
                                                                          Nothing, Nothing, Nothing, False, Nothing, False, False)
 
             With section
-                .AddColumn(SalesOrderLine_RepatList.Fields.AssetSerialNo, width:=100, title:="Serial No")
+                .AddColumn(SalesOrderLine_RepatList.Fields.AssetSerialNo, width:=100, caption:="Serial No")
 
-                .AddColumn(SalesOrderLine_RepatList.Fields.LocationName, width:=90, title:="Location")
-                .AddColumn(SalesOrderLine_RepatList.Fields.StockLocationStockLocationName, width:=120, title:="Stock Location")
-                .AddColumn(SalesOrderLine_RepatList.Fields.HandlingUnitStockLocationName, width:=120, title:="Handling Unit")
-                .AddColumn(SalesOrderLine_RepatList.Fields.StockLocationName, width:=120, title:="Stock Item Ref")
+                .AddColumn(SalesOrderLine_RepatList.Fields.LocationName, width:=90, caption:="Location")
+                .AddColumn(SalesOrderLine_RepatList.Fields.StockLocationStockLocationName, width:=120, caption:="Stock Location")
+                .AddColumn(SalesOrderLine_RepatList.Fields.HandlingUnitStockLocationName, width:=120, caption:="Handling Unit")
+                .AddColumn(SalesOrderLine_RepatList.Fields.StockLocationName, width:=120, caption:="Stock Item Ref")
 
                 ' vbNewLine splits the header over two lines, keeping the narrow column readable.
-                .AddColumn(SalesOrderLine_RepatList.Fields.CompositeOwnerClientName, width:=150, title:="Owner" & vbNewLine & "(or Suggested)")
+                .AddColumn(SalesOrderLine_RepatList.Fields.CompositeOwnerClientName, width:=150, caption:="Owner" & vbNewLine & "(or Suggested)")
 
-                .AddColumn(SalesOrderLine_RepatList.Fields.RepatAssetStatusName, width:=150, title:="Repat" & vbNewLine & "Status")
-                .AddColumn(SalesOrderLine_RepatList.Fields.ReturnReasonName, width:=160, title:="Return" & vbNewLine & "Reason")
+                .AddColumn(SalesOrderLine_RepatList.Fields.RepatAssetStatusName, width:=150, caption:="Repat" & vbNewLine & "Status")
+                .AddColumn(SalesOrderLine_RepatList.Fields.ReturnReasonName, width:=160, caption:="Return" & vbNewLine & "Reason")
 
                 ' HH is a 24-hour clock, so an afternoon time shows as 14:30 rather than 02:30.
                 ' Right alignment keeps the values lined up.
-                .AddColumn(SalesOrderLine_RepatList.Fields.RepatSuggestedOwnerEmailSentDateTime, width:=120, title:="Suggested Owner" & vbNewLine & "Email Sent Date/Time", format:="{0:dd MMM yyyy HH:mm}", alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Right)
-                .AddColumn(SalesOrderLine_RepatList.Fields.RepatAllOwnerEmailSentDateTime, width:=120, title:="Industry List" & vbNewLine & "Email Sent Date/Time", format:="{0:dd MMM yyyy HH:mm}", alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Right)
+                .AddColumn(SalesOrderLine_RepatList.Fields.RepatSuggestedOwnerEmailSentDateTime, width:=120, caption:="Suggested Owner" & vbNewLine & "Email Sent Date/Time", format:="{0:dd MMM yyyy HH:mm}", alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleRight)
+                .AddColumn(SalesOrderLine_RepatList.Fields.RepatAllOwnerEmailSentDateTime, width:=120, caption:="Industry List" & vbNewLine & "Email Sent Date/Time", format:="{0:dd MMM yyyy HH:mm}", alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleRight)
 
-                .AddColumn(SalesOrderLine_RepatList.Fields.ConsignmentClientName, width:=120, title:="Consignment" & vbNewLine & "Client")
+                .AddColumn(SalesOrderLine_RepatList.Fields.ConsignmentClientName, width:=120, caption:="Consignment" & vbNewLine & "Client")
                 ' Number type with f0 prints a whole value without decimals or group separators,
                 ' so 12345 shows as "12345", not "12,345.00".
-                .AddColumn(SalesOrderLine_RepatList.Fields.SalesOrderNo, RalnoRo.Reporting.Constants.ColumnType.Number, width:=90, title:="Consignment" & vbNewLine & "Order No", alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Center, format:="{0:f0}")
+                .AddColumn(SalesOrderLine_RepatList.Fields.SalesOrderNo, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, width:=90, caption:="Consignment" & vbNewLine & "Order No", alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, format:="{0:f0}")
 
-                .AddColumn(SalesOrderLine_RepatList.Fields.OriginatorClientName, width:=150, title:="Originator")
-                .AddColumn(SalesOrderLine_RepatList.Fields.CompositeDeliveryDate, width:=90, title:="Arrival" & vbNewLine & "Date", format:="{0:dd MMM yyyy}", alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Right)
-                .AddColumn(SalesOrderLine_RepatList.Fields.AssetTypeName, width:=90, title:="Asset Type")
-                .AddColumn(SalesOrderLine_RepatList.Fields.AssetModelName, width:=150, title:="Model")
-                .AddColumn(SalesOrderLine_RepatList.Fields.ModelGroupName, width:=160, title:="Model Group")
-                .AddColumn(SalesOrderLine_RepatList.Fields.ManufacturerName, width:=150, title:="Manufacturer")
+                .AddColumn(SalesOrderLine_RepatList.Fields.OriginatorClientName, width:=150, caption:="Originator")
+                .AddColumn(SalesOrderLine_RepatList.Fields.CompositeDeliveryDate, width:=90, caption:="Arrival" & vbNewLine & "Date", format:="{0:dd MMM yyyy}", alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleRight)
+                .AddColumn(SalesOrderLine_RepatList.Fields.AssetTypeName, width:=90, caption:="Asset Type")
+                .AddColumn(SalesOrderLine_RepatList.Fields.AssetModelName, width:=150, caption:="Model")
+                .AddColumn(SalesOrderLine_RepatList.Fields.ModelGroupName, width:=160, caption:="Model Group")
+                .AddColumn(SalesOrderLine_RepatList.Fields.ManufacturerName, width:=150, caption:="Manufacturer")
 
-                .AddColumn(SalesOrderLine_RepatList.Fields.ModuleSerialNo, width:=100, title:="Module" & vbNewLine & "Serial No")
-                .AddColumn(SalesOrderLine_RepatList.Fields.BadgeClientName, width:=150, title:="Badge")
-                .AddColumn(SalesOrderLine_RepatList.Fields.LabelClientName, width:=150, title:="Label")
-                .AddColumn(SalesOrderLine_RepatList.Fields.ManufacturerSerialNo, width:=100, title:="Manufacturer" & vbNewLine & "Serial GUID")
+                .AddColumn(SalesOrderLine_RepatList.Fields.ModuleSerialNo, width:=100, caption:="Module" & vbNewLine & "Serial No")
+                .AddColumn(SalesOrderLine_RepatList.Fields.BadgeClientName, width:=150, caption:="Badge")
+                .AddColumn(SalesOrderLine_RepatList.Fields.LabelClientName, width:=150, caption:="Label")
+                .AddColumn(SalesOrderLine_RepatList.Fields.ManufacturerSerialNo, width:=100, caption:="Manufacturer" & vbNewLine & "Serial GUID")
                 ' The same f0 format keeps a year such as 2015 from showing as "2,015".
-                .AddColumn(SalesOrderLine_RepatList.Fields.ManufactureYear, RalnoRo.Reporting.Constants.ColumnType.Number, width:=90, title:="Year of" & vbNewLine & "Manufacture", format:="{0:f0}", alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Center)
+                .AddColumn(SalesOrderLine_RepatList.Fields.ManufactureYear, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, width:=90, caption:="Year of" & vbNewLine & "Manufacture", format:="{0:f0}", alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter)
 
-                .AddColumn(SalesOrderLine_RepatList.Fields.DispatchApprovedDateTime, width:=120, title:="Dispatch" & vbNewLine & "Approved Date/Time", format:="{0:dd MMM yyyy HH:mm}", alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Right)
+                .AddColumn(SalesOrderLine_RepatList.Fields.DispatchApprovedDateTime, width:=120, caption:="Dispatch" & vbNewLine & "Approved Date/Time", format:="{0:dd MMM yyyy HH:mm}", alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleRight)
 
-                .AddColumn(SalesOrderLine_RepatList.Fields.DestructionApprovedDateTime, width:=120, title:="Destruction" & vbNewLine & "Approved Date/Time", format:="{0:dd MMM yyyy HH:mm}", alignmentH:=RalnoRo.Reporting.Constants.AlignmentH.Right)
+                .AddColumn(SalesOrderLine_RepatList.Fields.DestructionApprovedDateTime, width:=120, caption:="Destruction" & vbNewLine & "Approved Date/Time", format:="{0:dd MMM yyyy HH:mm}", alignment:=RalnoRo.Reporting.Constants.AlignmentH.MiddleRight)
 
             End With
 
             ' Adds the finished grid as the report's only section.
-            _report.AddSection(section, RalnoRo.Reporting.Constants.SpacerType.Pixel)
+            _report.AddSection(section, RalnoRo.Reporting.Constants.SpacerType.Short)
         End Sub
 
     End Class

@@ -25,7 +25,7 @@ Public Class Report : Implements IReport
 	Private ReadOnly _filterConsignmentClientID As Integer?
 	Private ReadOnly _filterSalesOrderID As Integer?
 	Private ReadOnly _salesOrderLoad_ListCacheItem As CacheItem
-	Public ReadOnly Property DocumentFileName As String
+	Public ReadOnly Property DocumentFileName As String Implements IReport.DocumentFileName
 	Public Sub New(
 		ByVal LoadNo As Integer?,
 		ByVal FilterSalesOrderLoadStatusID As Integer?,
@@ -77,26 +77,26 @@ Public Class Report : Implements IReport
 
 		' Unlike the order count, "{0:f0}" adds no thousands separator, so load 1234 shows as
 		' 1234.
-		grid.AddColumn(SalesOrderLoad_List.Fields.LOADNO, ColumnType.int, ColumnSummaryType.none, AlignmentH.left, "Load No", width:=60, format:="{0:f0}")
-		grid.AddColumn(SalesOrderLoad_List.Fields.LOADTYPENAME, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Load Type", width:=90)
+		grid.AddColumn(SalesOrderLoad_List.Fields.LOADNO, ColumnType.MaskedColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Load No", width:=60, format:="{0:f0}")
+		grid.AddColumn(SalesOrderLoad_List.Fields.LOADTYPENAME, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Load Type", width:=90)
 		' The header breaks onto two lines at vbCrLf. The value is formatted as a two-digit day,
 		' an abbreviated month name and a four-digit year.
-		grid.AddColumn(SalesOrderLoad_List.Fields.SCHEDULEDCOLLECTIONDATE, ColumnType.text, ColumnSummaryType.none, AlignmentH.center, "Scheduled" & vbCrLf & "Collection Date", width:=120, format:="{0:dd MMM yyyy}")
-		grid.AddColumn(SalesOrderLoad_List.Fields.SCHEDULEDDELIVERYDATE, ColumnType.text, ColumnSummaryType.none, AlignmentH.center, "Scheduled" & vbCrLf & "Delivery Date", width:=120, format:="{0:dd MMM yyyy}")
-		grid.AddColumn(SalesOrderLoad_List.Fields.ORIGINATORCLIENTNAMETEXT, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Originator", width:=180)
-		grid.AddColumn(SalesOrderLoad_List.Fields.HAULIERTYPENAME, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Haulier Type", width:=120)
-		grid.AddColumn(SalesOrderLoad_List.Fields.HAULIERNAME, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Haulier", width:=120)
-		grid.AddColumn(SalesOrderLoad_List.Fields.HAULIERBOOKINGREF, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Haulier" & vbCrLf & "Booking Ref", width:=90)
-		grid.AddColumn(SalesOrderLoad_List.Fields.VEHICLEREG, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Vehicle Reg", width:=100)
-		grid.AddColumn(SalesOrderLoad_List.Fields.DRIVERNAME, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Driver Name", width:=120)
+		grid.AddColumn(SalesOrderLoad_List.Fields.SCHEDULEDCOLLECTIONDATE, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleCenter, "Scheduled" & vbCrLf & "Collection Date", width:=120, format:="{0:dd MMM yyyy}")
+		grid.AddColumn(SalesOrderLoad_List.Fields.SCHEDULEDDELIVERYDATE, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleCenter, "Scheduled" & vbCrLf & "Delivery Date", width:=120, format:="{0:dd MMM yyyy}")
+		grid.AddColumn(SalesOrderLoad_List.Fields.ORIGINATORCLIENTNAMETEXT, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Originator", width:=180)
+		grid.AddColumn(SalesOrderLoad_List.Fields.HAULIERTYPENAME, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Haulier Type", width:=120)
+		grid.AddColumn(SalesOrderLoad_List.Fields.HAULIERNAME, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Haulier", width:=120)
+		grid.AddColumn(SalesOrderLoad_List.Fields.HAULIERBOOKINGREF, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Haulier" & vbCrLf & "Booking Ref", width:=90)
+		grid.AddColumn(SalesOrderLoad_List.Fields.VEHICLEREG, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Vehicle Reg", width:=100)
+		grid.AddColumn(SalesOrderLoad_List.Fields.DRIVERNAME, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Driver Name", width:=120)
 		' This is the only summed column, giving the total order count across all listed loads.
 		' "{0:n0}" groups thousands with no decimals, so 1234 shows as 1,234 in an English
 		' culture.
-		grid.AddColumn(SalesOrderLoad_List.Fields.SALESORDERCOUNT, ColumnType.int, ColumnSummaryType.sum, AlignmentH.right, "No of" & vbCrLf & "Orders", width:=60, format:="{0:n0}")
-		grid.AddColumn(SalesOrderLoad_List.Fields.LASTUPDATEDTEXT, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Last Updated", width:=150)
-		grid.AddColumn(SalesOrderLoad_List.Fields.SALESORDERLOADSTATUSNAME, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Load Status", width:=120)
+		grid.AddColumn(SalesOrderLoad_List.Fields.SALESORDERCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Orders", width:=60, format:="{0:n0}")
+		grid.AddColumn(SalesOrderLoad_List.Fields.LASTUPDATEDTEXT, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Last Updated", width:=150)
+		grid.AddColumn(SalesOrderLoad_List.Fields.SALESORDERLOADSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Load Status", width:=120)
 
-		Me._report.AddSection(grid, SpacerType.single)
+		Me._report.AddSection(grid, SpacerType.Full)
 	End Sub
 
 End Class

@@ -19,7 +19,7 @@ Public Class Report : Implements IReport
 	Private _report As RalnoRoReport
 	Private ReadOnly _salesOrderID As Integer?
 	Private ReadOnly _salesOrderTransferLine_InvalidImportCacheItem As CacheItem
-	Public ReadOnly Property DocumentFileName As String
+	Public ReadOnly Property DocumentFileName As String Implements IReport.DocumentFileName
 	Public Sub New(
 		ByVal SalesOrderID As Integer?)
 
@@ -49,13 +49,13 @@ Public Class Report : Implements IReport
 
 		' "{0:f0}" prints the row number with no decimals and no thousands grouping, so 1234 shows
 		' as 1234. vbCrLf splits the header over two lines.
-		grid.AddColumn(DAL.Silos.SalesOrderTransferLine_InvalidImport.Fields.ROWNO, ColumnType.int, ColumnSummaryType.none, AlignmentH.right, "Excel" & vbCrLf & "Row No", width:=60, format:="{0:f0}")
-		grid.AddColumn(DAL.Silos.SalesOrderTransferLine_InvalidImport.Fields.ASSETSERIALNO, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Serial No", width:=90)
-		grid.AddColumn(DAL.Silos.SalesOrderTransferLine_InvalidImport.Fields.ASSETTYPENAME, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Asset Type", width:=90)
-		grid.AddColumn(DAL.Silos.SalesOrderTransferLine_InvalidImport.Fields.SERVICECONTRACTNAME, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Service Contract", width:=150)
-		grid.AddColumn(DAL.Silos.SalesOrderTransferLine_InvalidImport.Fields.ERRORMESSAGE, ColumnType.text, ColumnSummaryType.none, AlignmentH.left, "Error Message", width:=300)
+		grid.AddColumn(DAL.Silos.SalesOrderTransferLine_InvalidImport.Fields.ROWNO, ColumnType.MaskedColumn, ColumnSummaryType.none, AlignmentH.MiddleRight, "Excel" & vbCrLf & "Row No", width:=60, format:="{0:f0}")
+		grid.AddColumn(DAL.Silos.SalesOrderTransferLine_InvalidImport.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Serial No", width:=90)
+		grid.AddColumn(DAL.Silos.SalesOrderTransferLine_InvalidImport.Fields.ASSETTYPENAME, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Asset Type", width:=90)
+		grid.AddColumn(DAL.Silos.SalesOrderTransferLine_InvalidImport.Fields.SERVICECONTRACTNAME, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Service Contract", width:=150)
+		grid.AddColumn(DAL.Silos.SalesOrderTransferLine_InvalidImport.Fields.ERRORMESSAGE, ColumnType.TextColumn, ColumnSummaryType.none, AlignmentH.MiddleLeft, "Error Message", width:=300)
 
-		Me._report.AddSection(grid, SpacerType.single)
+		Me._report.AddSection(grid, SpacerType.Full)
 	End Sub
 
 End Class

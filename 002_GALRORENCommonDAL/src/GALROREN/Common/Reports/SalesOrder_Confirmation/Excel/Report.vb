@@ -63,41 +63,41 @@ Namespace Global.GALROREN.Common.Reports.SalesOrder_Confirmation.Excel
 		Private Sub SalesOrderLine_ListGrid()
 			' The grid uses the same Data as the report. Columns appear left to right in the order
 			' AddColumn is called below.
-			Dim _salesOrderLine_ListGrid As New RalnoRo.Reporting.Sections.GridSection(Me._report.PageType, Me._salesOrderLine_ListCacheItem.Data, RalnoRo.Reporting.Constants.AbstractBorderType.Grid, False, 8, False, TotalMerger:="Total")
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.CONSIGNMENTCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Consignment Client", WidthPoints:=200)
+			Dim _salesOrderLine_ListGrid As New RalnoRo.Reporting.Sections.GridSection(Me._report.PageType, Me._salesOrderLine_ListCacheItem.Data, RalnoRo.Reporting.Constants.AbstractBorderType.All, False, 8, False, aggregateLeftHandSideText:="Total")
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.CONSIGNMENTCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Consignment Client", width:=200)
 			' The order number is a number column. "{0:f0}" shows it with no decimals, so 1042.0
 			' prints as "1042". vbCrLf splits the header over two lines.
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.SALESORDERNO, RalnoRo.Reporting.Constants.ColumnType.type_Number, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Consignment" & vbCrLf & "Order No", WidthPoints:=90, NumberFormat:="{0:f0}")
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ASSETSERIALNO, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Serial No", WidthPoints:=120)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.STOCKLAYERSTOCKLOCATIONFULLNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Stock Cage" & vbCrLf & "Ref & Layer", WidthPoints:=200)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.SERVICECONTRACTNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Current" & vbCrLf & "Service Contract", WidthPoints:=300)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ASSETMATCHTYPENAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Check In" & vbCrLf & "Status", WidthPoints:=140)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ASSETSTATUSNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Asset Status", WidthPoints:=180)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.SALESORDERLINEINVOICESTATUSNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Invoicing Status", WidthPoints:=160)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.TRACKINGCODE, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Tracking Code", WidthPoints:=150)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.RETURNREASONNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Return Reason", WidthPoints:=100)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.SUGGESTEDOWNERCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Suggested" & vbCrLf & "Owner", WidthPoints:=200)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ORIGINALASSETTYPENAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Original" & vbCrLf & "Asset Type", WidthPoints:=140)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ORIGINALASSETMODELNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Original" & vbCrLf & "Model", WidthPoints:=140)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ORIGINALMANUFACTURERNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Original" & vbCrLf & "Manufacturer", WidthPoints:=160)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.SALESORDERNO, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Consignment" & vbCrLf & "Order No", width:=90, format:="{0:f0}")
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ASSETSERIALNO, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Serial No", width:=120)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.STOCKLAYERSTOCKLOCATIONFULLNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Stock Cage" & vbCrLf & "Ref & Layer", width:=200)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.SERVICECONTRACTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Current" & vbCrLf & "Service Contract", width:=300)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ASSETMATCHTYPENAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Check In" & vbCrLf & "Status", width:=140)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ASSETSTATUSNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Asset Status", width:=180)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.SALESORDERLINEINVOICESTATUSNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Invoicing Status", width:=160)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.TRACKINGCODE, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Tracking Code", width:=150)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.RETURNREASONNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Return Reason", width:=100)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.SUGGESTEDOWNERCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Suggested" & vbCrLf & "Owner", width:=200)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ORIGINALASSETTYPENAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Original" & vbCrLf & "Asset Type", width:=140)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ORIGINALASSETMODELNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Original" & vbCrLf & "Model", width:=140)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ORIGINALMANUFACTURERNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Original" & vbCrLf & "Manufacturer", width:=160)
 			' The year uses the same zero-decimal format, so 2015.0 prints as "2015". It is
 			' centred, unlike the other columns.
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ORIGINALMANUFACTUREYEAR, RalnoRo.Reporting.Constants.ColumnType.type_Number, , RalnoRo.Reporting.Constants.AlignmentH.Center, "Original Year" & vbCrLf & "of Manufacture", WidthPoints:=90, NumberFormat:="{0:f0}")
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ORIGINALSERVICECONTRACTNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Original" & vbCrLf & "Service Contract", WidthPoints:=300)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.MODULESERIALNO, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Module" & vbCrLf & "Serial No", WidthPoints:=120)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.BADGECLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Badge", WidthPoints:=160)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.LABELCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Label", WidthPoints:=160)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.MANUFACTURERSERIALNO, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Manufacturer" & vbCrLf & "Serial / GUID", WidthPoints:=160)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.CLIENTPALLETREF, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Client" & vbCrLf & "Pallet Ref", WidthPoints:=120)
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.DISPATCHORDERNOTEXT, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Dispatch" & vbCrLf & "Order No", WidthPoints:=100)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ORIGINALMANUFACTUREYEAR, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Original Year" & vbCrLf & "of Manufacture", width:=90, format:="{0:f0}")
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.ORIGINALSERVICECONTRACTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Original" & vbCrLf & "Service Contract", width:=300)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.MODULESERIALNO, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Module" & vbCrLf & "Serial No", width:=120)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.BADGECLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Badge", width:=160)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.LABELCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Label", width:=160)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.MANUFACTURERSERIALNO, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Manufacturer" & vbCrLf & "Serial / GUID", width:=160)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.CLIENTPALLETREF, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Client" & vbCrLf & "Pallet Ref", width:=120)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.DISPATCHORDERNOTEXT, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Dispatch" & vbCrLf & "Order No", width:=100)
 
 			'Transfer Fields if needed - for transfer orders
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.TRANSFERTOSALESORDERNO, RalnoRo.Reporting.Constants.ColumnType.type_Number, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Transfer To" & vbCrLf & "Consignment", WidthPoints:=100, NumberFormat:="{0:f0}")
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.TRANSFERFROMSALESORDERNO, RalnoRo.Reporting.Constants.ColumnType.type_Number, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Transfer From" & vbCrLf & "Consignment", WidthPoints:=100, NumberFormat:="{0:f0}")
-			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.TRANSFERFROMORIGINATORCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.type_Text, , RalnoRo.Reporting.Constants.AlignmentH.Left, "Transfer From" & vbCrLf & "Originator", WidthPoints:=180)
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.TRANSFERTOSALESORDERNO, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Transfer To" & vbCrLf & "Consignment", width:=100, format:="{0:f0}")
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.TRANSFERFROMSALESORDERNO, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Transfer From" & vbCrLf & "Consignment", width:=100, format:="{0:f0}")
+			_salesOrderLine_ListGrid.AddColumn(DAL.Silos.SalesOrderLine_List.Fields.TRANSFERFROMORIGINATORCLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Transfer From" & vbCrLf & "Originator", width:=180)
 
 			' The grid goes in as one section, with a one-line spacer.
-			Me._report.AddSection(_salesOrderLine_ListGrid, RalnoRo.Reporting.Constants.SpacerType.spacer_1Line)
+			Me._report.AddSection(_salesOrderLine_ListGrid, RalnoRo.Reporting.Constants.SpacerType.Full)
 		End Sub
 #End Region
 

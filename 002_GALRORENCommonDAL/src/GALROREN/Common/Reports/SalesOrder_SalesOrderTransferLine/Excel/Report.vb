@@ -35,7 +35,7 @@ Public Class Report
     Me.DocumentFileName = documentFileName
     _assetTypeID = AssetTypeID
     _salesOrderID = SalesOrderID
-    _salesOrderTransferLine_ListCacheItem = Common.Helpers.APSV.DataLayer.SalesOrderTransferLine_List.Get(_salesOrderID, _assetTypeID)
+    _salesOrderTransferLine_ListCacheItem = GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderTransferLine_List.Get(_salesOrderID, _assetTypeID)
     ' Throwing here means a constructed report always holds a successful cache item, so
     ' GenerateReport does not check it again.
     If (_salesOrderTransferLine_ListCacheItem.Success = False) Then
@@ -61,22 +61,22 @@ Public Class Report
 #Region " SalesOrderTransferLine_ListGrid "
   Private Sub SalesOrderTransferLine_ListGrid()
     ' The eleven column widths add up to 1640.
-    Dim reportSection As New GridSection(_report.PageType, _salesOrderTransferLine_ListCacheItem.Data, AbstractBorderType.Both, False, 8, False, Nothing, False, False, "Total")
+    Dim reportSection As New GridSection(_report.PageType, _salesOrderTransferLine_ListCacheItem.Data, AbstractBorderType.All, False, 8, False, Nothing, False, False, "Total")
 
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.ASSETSERIALNO, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Serial No", "", Nothing, 90)
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Serial No", "", Nothing, 90)
     ' vbNewLine splits the header over two lines.
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.STOCKLAYERSTOCKLOCATIONFULLNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Stock Cage" & vbNewLine & "Ref & Layer", "", Nothing, 150)
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.TRANSFERTOSERVICECONTRACTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Transfer To Service Contract", "", Nothing, 250)
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.SUGGESTEDOWNERCLIENTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Suggested Owner" & vbNewLine & "(Repat Contract Only)", "", Nothing, 250)
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.ASSETSTATUSNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Current" & vbNewLine & "Asset Status", "", Nothing, 150)
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.CURRENTSERVICECONTRACTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Current" & vbNewLine & "Service Contract", "", Nothing, 150)
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.STOCKLAYERSTOCKLOCATIONFULLNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Stock Cage" & vbNewLine & "Ref & Layer", "", Nothing, 150)
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.TRANSFERTOSERVICECONTRACTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Transfer To Service Contract", "", Nothing, 250)
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.SUGGESTEDOWNERCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Suggested Owner" & vbNewLine & "(Repat Contract Only)", "", Nothing, 250)
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.ASSETSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Current" & vbNewLine & "Asset Status", "", Nothing, 150)
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.CURRENTSERVICECONTRACTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Current" & vbNewLine & "Service Contract", "", Nothing, 150)
     ' "{0:f0}" prints the order number without group separators, so 12345 shows as 12345 rather
     ' than 12,345.
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.SALESORDERNO, ColumnType.Int32, ColumnSummaryType.None, AlignmentH.Near, "Current Consignment" & vbNewLine & "Order No", "", Nothing, 60, , , "{0:f0}")
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.OWNERCLIENTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Owner", "", Nothing, 150)
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.ASSETTYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Asset Type", "", Nothing, 90)
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.ASSETMODELNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Model", "", Nothing, 150)
-    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.MANUFACTURERNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Manufacturer", "", Nothing, 150)
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.SALESORDERNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Current Consignment" & vbNewLine & "Order No", "", Nothing, 60, , , "{0:f0}")
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.OWNERCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Owner", "", Nothing, 150)
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.ASSETTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Type", "", Nothing, 90)
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.ASSETMODELNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Model", "", Nothing, 150)
+    reportSection.AddColumn(DAL.Silos.SalesOrderTransferLine_List.Fields.MANUFACTURERNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Manufacturer", "", Nothing, 150)
 
     _report.AddSection(reportSection)
   End Sub

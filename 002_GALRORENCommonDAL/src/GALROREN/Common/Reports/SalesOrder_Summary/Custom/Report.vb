@@ -311,7 +311,7 @@ Public Class Report
         ' while 123 stays "123".
         repColumn.AddItem("Consignment Order No:", SalesOrder_Report.Fields.SALESORDERNO, Nothing, Format:="{0:d2}")
         repColumn.AddItem("Consignment Receipt Date:", SalesOrder_Report.Fields.ACTUALDELIVERYDATETIME, Nothing, Format:="{0:dd MMM yyyy}")
-        _report.AddSection(listSection, SpacerType.VerticalAndHorizontal)
+        _report.AddSection(listSection, SpacerType.Line)
 
     End Sub
 
@@ -361,27 +361,27 @@ Public Class Report
     ''' </summary>
     Private Sub SalesOrderLine_AssetsReceivedGrid()
         _report.AddTextSection("The following assets were received:")
-        _report.AddTextSection("Assets Received", Nothing, AlignmentH.Left, AbstractBorderType.Bottom, True, False, Nothing, Color.White, Color.Black, MarginBottom:=1)
+        _report.AddTextSection("Assets Received", Nothing, AlignmentH.MiddleLeft, AbstractBorderType.HorizontalLines, True, False, Nothing, Color.White, Color.Black, MarginBottom:=1)
 
         Dim gridSection As GridSection
         ' expected assets
         gridSection = New GridSection(_report.PageType, _salesOrderLine_ExpectedAssetCacheItem.Data)
 
-        gridSection.AddColumn(SalesOrderLine_ExpectedAsset_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Expected Assets Received", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_ExpectedAsset_ReportList.Fields.ASSETTYPENAME, caption:="Expected Assets Received", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
         Dim totalExpectedAssertCount As Integer? = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_ExpectedAssetCacheItem.Data, SalesOrderLine_ExpectedAsset_ReportList.Fields.TOTALASSETCOUNT)
         ' The caption uses "{0:#,###,###}", so 1234567 shows as "1,234,567" and 950 as "950". A
         ' zero total renders as empty text because the '#' placeholders drop a lone zero, and a
         ' Nothing total also renders empty. Row values use "{0:n0}", so a zero row still shows
         ' "0". The same pattern repeats in every grid below.
-        gridSection.AddColumn(SalesOrderLine_ExpectedAsset_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", totalExpectedAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_ExpectedAsset_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", totalExpectedAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
         _report.AddSection(gridSection)
 
         ' additional assets
         gridSection = New GridSection(_report.PageType, _salesOrderLine_AdditionalAssetCacheItem.Data)
         Dim totalAdditionalAssertCount As Integer? = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_AdditionalAssetCacheItem.Data, SalesOrderLine_AdditionalAsset_ReportList.Fields.TOTALASSETCOUNT)
 
-        gridSection.AddColumn(SalesOrderLine_AdditionalAsset_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Additional Assets Received", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_AdditionalAsset_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", totalAdditionalAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_AdditionalAsset_ReportList.Fields.ASSETTYPENAME, caption:="Additional Assets Received", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_AdditionalAsset_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", totalAdditionalAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
         _report.AddSection(gridSection)
 
         ' Only disposal adds the destroyed and dispatched grids here. For triage, the
@@ -393,16 +393,16 @@ Public Class Report
 
             ' The same destruction-approved list is captioned "Total Assets Destroyed" here and
             ' "Destroyed" in Assets Completed.
-            gridSection.AddColumn(SalesOrderLine_DestructionApproved_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Total Assets Destroyed", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-            gridSection.AddColumn(SalesOrderLine_DestructionApproved_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", totalDestructionApprovedAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+            gridSection.AddColumn(SalesOrderLine_DestructionApproved_ReportList.Fields.ASSETTYPENAME, caption:="Total Assets Destroyed", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+            gridSection.AddColumn(SalesOrderLine_DestructionApproved_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", totalDestructionApprovedAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
             _report.AddSection(gridSection)
 
             ' dispatch approved assets
             gridSection = New GridSection(_report.PageType, _salesOrderLine_DispatchApprovedAssetCacheItem.Data)
             Dim totalDispatchApprovedAssertCount As Integer? = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_DispatchApprovedAssetCacheItem.Data, SalesOrderLine_DispatchApproved_ReportList.Fields.TOTALASSETCOUNT)
 
-            gridSection.AddColumn(SalesOrderLine_DispatchApproved_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Total Assets Dispatched", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-            gridSection.AddColumn(SalesOrderLine_DispatchApproved_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", totalDispatchApprovedAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+            gridSection.AddColumn(SalesOrderLine_DispatchApproved_ReportList.Fields.ASSETTYPENAME, caption:="Total Assets Dispatched", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+            gridSection.AddColumn(SalesOrderLine_DispatchApproved_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", totalDispatchApprovedAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
             _report.AddSection(gridSection)
 
         End If
@@ -414,8 +414,8 @@ Public Class Report
             gridSection = New GridSection(_report.PageType, _salesOrderLine_TriageAssetCacheItem.Data)
 
             Dim TotalAssertCount As Integer? = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_TriageAssetCacheItem.Data, SalesOrderLine_TriageAsset_ReportList.Fields.TOTALASSETCOUNT)
-            gridSection.AddColumn(SalesOrderLine_TriageAsset_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Total Assets Received", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-            gridSection.AddColumn(SalesOrderLine_TriageAsset_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+            gridSection.AddColumn(SalesOrderLine_TriageAsset_ReportList.Fields.ASSETTYPENAME, caption:="Total Assets Received", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+            gridSection.AddColumn(SalesOrderLine_TriageAsset_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
             _report.AddSection(gridSection)
         End If
 
@@ -431,7 +431,7 @@ Public Class Report
     Private Sub SalesOrderLine_AssetsProcessedGrid()
 
         _report.AddTextSection("Assets have been processed as follows:")
-        _report.AddTextSection("Assets Processed", Nothing, AlignmentH.Left, AbstractBorderType.Bottom, True, False, Nothing, Color.White, Color.Black, MarginBottom:=1)
+        _report.AddTextSection("Assets Processed", Nothing, AlignmentH.MiddleLeft, AbstractBorderType.HorizontalLines, True, False, Nothing, Color.White, Color.Black, MarginBottom:=1)
 
         Dim gridSection As GridSection
         ' Total Processing complete
@@ -440,8 +440,8 @@ Public Class Report
         ' TotalAssertCount is reused for every grid in this method. Each grid reassigns it before
         ' building its caption, so every caption reflects only its own list.
         Dim TotalAssertCount As Integer? = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_ProcessingCompleteAssetCacheItem.Data, SalesOrderLine_ProcessingComplete_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_ProcessingComplete_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Triage & Refurbishment Completed", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_ProcessingComplete_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_ProcessingComplete_ReportList.Fields.ASSETTYPENAME, caption:="Triage & Refurbishment Completed", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_ProcessingComplete_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
 
         _report.AddSection(gridSection)
 
@@ -449,8 +449,8 @@ Public Class Report
         gridSection = New GridSection(_report.PageType, _salesOrderLine_FailedInWarrantyAssetCacheItem.Data)
 
         TotalAssertCount = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_FailedInWarrantyAssetCacheItem.Data, SalesOrderLine_FailedInWarranty_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_FailedInWarranty_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Failed In Warranty", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_FailedInWarranty_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_FailedInWarranty_ReportList.Fields.ASSETTYPENAME, caption:="Failed In Warranty", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_FailedInWarranty_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
 
         _report.AddSection(gridSection)
 
@@ -458,24 +458,24 @@ Public Class Report
         gridSection = New GridSection(_report.PageType, _salesOrderLine_FailedNonWarrantyAssetCacheItem.Data)
 
         TotalAssertCount = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_FailedNonWarrantyAssetCacheItem.Data, SalesOrderLine_FailedNonWarranty_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_FailedNonWarranty_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Failed with No Warranty", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_FailedNonWarranty_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_FailedNonWarranty_ReportList.Fields.ASSETTYPENAME, caption:="Failed with No Warranty", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_FailedNonWarranty_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
         _report.AddSection(gridSection)
 
         ' Failed OutWarranty
         gridSection = New GridSection(_report.PageType, _salesOrderLine_FailedOutWarrantyAssetCacheItem.Data)
 
         TotalAssertCount = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_FailedOutWarrantyAssetCacheItem.Data, SalesOrderLine_FailedOutWarranty_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_FailedOutWarranty_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Failed Out of Warranty", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_FailedOutWarranty_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_FailedOutWarranty_ReportList.Fields.ASSETTYPENAME, caption:="Failed Out of Warranty", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_FailedOutWarranty_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
         _report.AddSection(gridSection)
 
         ' Failed UnknownWarranty
         gridSection = New GridSection(_report.PageType, _salesOrderLine_FailedUnknownWarrantyAssetCacheItem.Data)
 
         TotalAssertCount = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_FailedUnknownWarrantyAssetCacheItem.Data, SalesOrderLine_FailedUnknownWarranty_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_FailedUnknownWarranty_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Failed with Unknown Warranty", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_FailedUnknownWarranty_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_FailedUnknownWarranty_ReportList.Fields.ASSETTYPENAME, caption:="Failed with Unknown Warranty", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_FailedUnknownWarranty_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
         _report.AddSection(gridSection)
 
         _report.AddVerticalSpacerSection()
@@ -491,15 +491,15 @@ Public Class Report
         ' destruction-approved list used first here is always loaded, but the dispatched and
         ' stored lists exist only under triage.
         _report.AddTextSection("Assets have been completed as follows:")
-        _report.AddTextSection("Assets Completed", Nothing, AlignmentH.Left, AbstractBorderType.Bottom, True, False, Nothing, Color.White, Color.Black, MarginBottom:=1)
+        _report.AddTextSection("Assets Completed", Nothing, AlignmentH.MiddleLeft, AbstractBorderType.HorizontalLines, True, False, Nothing, Color.White, Color.Black, MarginBottom:=1)
 
         Dim gridSection As GridSection
         ' destruction approved assets
         gridSection = New GridSection(_report.PageType, _salesOrderLine_DestructionApprovedAssetCacheItem.Data)
 
         Dim TotalAssertCount As Integer? = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_DestructionApprovedAssetCacheItem.Data, SalesOrderLine_DestructionApproved_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_DestructionApproved_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Destroyed", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_DestructionApproved_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_DestructionApproved_ReportList.Fields.ASSETTYPENAME, caption:="Destroyed", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_DestructionApproved_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
 
         _report.AddSection(gridSection)
 
@@ -507,16 +507,16 @@ Public Class Report
         gridSection = New GridSection(_report.PageType, _salesOrderLine_DispatchedAssetCacheItem.Data)
 
         TotalAssertCount = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_DispatchedAssetCacheItem.Data, SalesOrderLine_Dispatched_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_Dispatched_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Dispatched", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_Dispatched_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_Dispatched_ReportList.Fields.ASSETTYPENAME, caption:="Dispatched", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_Dispatched_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
         _report.AddSection(gridSection)
 
         ' stored assets
         gridSection = New GridSection(_report.PageType, _salesOrderLine_StoredAssetCacheItem.Data)
 
         TotalAssertCount = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_StoredAssetCacheItem.Data, SalesOrderLine_Stored_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_Stored_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Stored", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_Stored_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_Stored_ReportList.Fields.ASSETTYPENAME, caption:="Stored", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_Stored_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalAssertCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
         _report.AddSection(gridSection)
 
         _report.AddVerticalSpacerSection()
@@ -531,23 +531,23 @@ Public Class Report
         ' Repatriation skips the shared Assets Received section, so this heading and its wording
         ' take its place.
         _report.AddTextSection("The following assets were received:")
-        _report.AddTextSection("Assets Received", Nothing, AlignmentH.Left, AbstractBorderType.Bottom, True, False, Nothing, Color.White, Color.Black, MarginBottom:=1)
+        _report.AddTextSection("Assets Received", Nothing, AlignmentH.MiddleLeft, AbstractBorderType.HorizontalLines, True, False, Nothing, Color.White, Color.Black, MarginBottom:=1)
 
         Dim gridSection As GridSection
         ' received assets
         gridSection = New GridSection(_report.PageType, _salesOrderLine_ReceivedAssetCacheItem.Data)
 
         Dim TotalRepatriationAssetCount As Integer? = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_ReceivedAssetCacheItem.Data, SalesOrderLine_ReceivedAsset_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_ReceivedAsset_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Assets Received", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_ReceivedAsset_ReportList.Fields.TOTALREPATRIATIONASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalRepatriationAssetCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_ReceivedAsset_ReportList.Fields.ASSETTYPENAME, caption:="Assets Received", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_ReceivedAsset_ReportList.Fields.TOTALREPATRIATIONASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalRepatriationAssetCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
 
         _report.AddSection(gridSection)
 
         ' Repatriated Asset
         gridSection = New GridSection(_report.PageType, _salesOrderLine_RepatriatedAssetCacheItem.Data)
         TotalRepatriationAssetCount = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_RepatriatedAssetCacheItem.Data, SalesOrderLine_Repatriated_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_Repatriated_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Assets Repatriated", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_Repatriated_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalRepatriationAssetCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_Repatriated_ReportList.Fields.ASSETTYPENAME, caption:="Assets Repatriated", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_Repatriated_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalRepatriationAssetCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
         _report.AddSection(gridSection)
 
 
@@ -555,8 +555,8 @@ Public Class Report
         gridSection = New GridSection(_report.PageType, _salesOrderLine_DestroyedAssetCacheItem.Data)
 
         TotalRepatriationAssetCount = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_DestroyedAssetCacheItem.Data, SalesOrderLine_Destroyed_ReportList.Fields.TOTALASSETCOUNT)
-        gridSection.AddColumn(SalesOrderLine_Destroyed_ReportList.Fields.ASSETTYPENAME, ColumnCaption:="Assets Destroyed (or Approved for Destruction)", ColumnCaptionBackColor:=_headerBackColor, ColumnCaptionFontColor:=_headerFontColor, showTotal:=True)
-        gridSection.AddColumn(SalesOrderLine_Destroyed_ReportList.Fields.TOTALASSETCOUNT, ColumnType.Integer, ColumnCaption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalRepatriationAssetCount), Nothing), Width:=90, Format:="{0:n0}", ColumnCaptionFontColor:=_headerFontColor, ColumnCaptionBackColor:=_headerBackColor)
+        gridSection.AddColumn(SalesOrderLine_Destroyed_ReportList.Fields.ASSETTYPENAME, caption:="Assets Destroyed (or Approved for Destruction)", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
+        gridSection.AddColumn(SalesOrderLine_Destroyed_ReportList.Fields.TOTALASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalRepatriationAssetCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
         _report.AddSection(gridSection)
 
         _report.AddVerticalSpacerSection()
@@ -590,11 +590,11 @@ Public Class Report
         If Not listcache.Success Then Throw New CacheItemException(listcache)
 
 
-        Dim gridSection = New GridSection(_report.PageType, listcache.Data, AbstractBorderType.Bottom, False, 8, False, Nothing, False, supressTotal, "Total", Nothing, Nothing, Nothing, False, Nothing, False, False)
-        gridSection.AddColumn(SalesOrderLine_List.Fields.ORIGINALASSETTYPENAME, ColumnCaption:="Asset Type", Width:=120)
-        gridSection.AddColumn(SalesOrderLine_List.Fields.ASSETSERIALNO, ColumnCaption:="Asset Serial Number")
-        gridSection.AddColumn(SalesOrderLine_List.Fields.ASSETMATCHTYPENAME, ColumnCaption:="Status", Width:=180)
-        _report.AddSection(gridSection, SpacerType.VerticalAndHorizontal)
+        Dim gridSection = New GridSection(_report.PageType, listcache.Data, AbstractBorderType.HorizontalLines, False, 8, False, Nothing, False, supressTotal, "Total", Nothing, Nothing, Nothing, False, Nothing, False, False)
+        gridSection.AddColumn(SalesOrderLine_List.Fields.ORIGINALASSETTYPENAME, caption:="Asset Type", Width:=120)
+        gridSection.AddColumn(SalesOrderLine_List.Fields.ASSETSERIALNO, caption:="Asset Serial Number")
+        gridSection.AddColumn(SalesOrderLine_List.Fields.ASSETMATCHTYPENAME, caption:="Status", Width:=180)
+        _report.AddSection(gridSection, SpacerType.Line)
 
 
     End Sub

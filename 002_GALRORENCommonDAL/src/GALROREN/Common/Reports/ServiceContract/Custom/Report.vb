@@ -77,20 +77,20 @@ Namespace Global.GALROREN.Common.Reports.ServiceContract.Custom
         Private Sub ServiceContractSection()
             Dim list = New ListSection(_report.PageType, _serviceContractCacheItem.Data,,20)
             Dim lcol = list.NewColumn(130)
-            lcol.AddItem("Client:", DAL.Silos.ServiceContract.Fields.CLIENTNAME, Column:=1)
-            lcol.AddItem("Service Type:", DAL.Silos.ServiceContract.Fields.SERVICETYPENAME, Column:=1)
-            lcol.AddItem("Asset Type:", DAL.Silos.ServiceContract.Fields.ASSETTYPENAME, Column:=1)
-            lcol.AddItem("Service Contract Name:", DAL.Silos.ServiceContract.Fields.SERVICECONTRACTNAME, Column:=1)
-            lcol.AddItem("Service Contract Ref:", DAL.Silos.ServiceContract.Fields.SERVICECONTRACTREF, Column:=1)
+            lcol.AddItem("Client:", DAL.Silos.ServiceContract.Fields.CLIENTNAME)
+            lcol.AddItem("Service Type:", DAL.Silos.ServiceContract.Fields.SERVICETYPENAME)
+            lcol.AddItem("Asset Type:", DAL.Silos.ServiceContract.Fields.ASSETTYPENAME)
+            lcol.AddItem("Service Contract Name:", DAL.Silos.ServiceContract.Fields.SERVICECONTRACTNAME)
+            lcol.AddItem("Service Contract Ref:", DAL.Silos.ServiceContract.Fields.SERVICECONTRACTREF)
 
-            _report.AddSection(list, Constants.SpacerType.MultiRow)
+            _report.AddSection(list, Constants.SpacerType.Full)
         End Sub
 
         Private Sub ServiceItemFailureCategoryGrid(ByVal row As DataRow)
             ' Field(Of Integer) throws if SERVICEITEMID is null, so every service step row needs
             ' an ID. Only the categories whose SERVICEITEMID matches this step go into its grid.
-            Dim grid As New GridSection(_report.PageType, Filter(_serviceItemFailureCategoryCacheItem.Data, ServiceItemFailureCategory_List.Fields.SERVICEITEMID, row.Field(Of Integer)(ServiceItem_List.Fields.SERVICEITEMID)), Constants.AbstractBorderType.AllRows, , , , , , , , , , , , , , True)
-            grid.AddTitleGroupColumn(ServiceItemFailureCategory_List.Fields.SERVICEITEMREPORTTEXT, RalnoRo.Reporting.Constants.ColumnType.Text)
+            Dim grid As New GridSection(_report.PageType, Filter(_serviceItemFailureCategoryCacheItem.Data, ServiceItemFailureCategory_List.Fields.SERVICEITEMID, row.Field(Of Integer)(ServiceItem_List.Fields.SERVICEITEMID)), Constants.AbstractBorderType.HorizontalLines, , , , , , , , , , , , , , True)
+            grid.AddTitleGroupColumn(ServiceItemFailureCategory_List.Fields.SERVICEITEMREPORTTEXT, RalnoRo.Reporting.Constants.ColumnType.TextColumn)
 
             ' Both difference thresholds depend on the same flag, so they appear together or not
             ' at all. Field(Of Boolean) throws on null, so every step's flag columns must be
@@ -99,19 +99,19 @@ Namespace Global.GALROREN.Common.Reports.ServiceContract.Custom
                 ' This format adds group separators, keeps at least one integer digit and allows
                 ' up to three decimals. For example, 1234.5 shows as "1,234.5" and 0.12345 as
                 ' "0.123".
-                grid.AddGroupColumn(ServiceItemFailureCategory_List.Fields.MINTESTRESULTDIFF, RalnoRo.Reporting.Constants.ColumnType.Text, , "Minimum Difference to Pass", , , , "{0:###,0.###}")
+                grid.AddGroupColumn(ServiceItemFailureCategory_List.Fields.MINTESTRESULTDIFF, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , "Minimum Difference to Pass", , , , "{0:###,0.###}")
             End If
             If row.Field(Of Boolean)(ServiceItem_List.Fields.ISTESTRESULTDIFF) Then
-                grid.AddGroupColumn(ServiceItemFailureCategory_List.Fields.MAXTESTRESULTDIFF, RalnoRo.Reporting.Constants.ColumnType.Text, , "Maximum Difference to Pass", , , , "{0:###,0.###}")
+                grid.AddGroupColumn(ServiceItemFailureCategory_List.Fields.MAXTESTRESULTDIFF, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , "Maximum Difference to Pass", , , , "{0:###,0.###}")
             End If
 
             ' The optional columns are chosen per step, so grids for different steps can have
             ' different column sets.
             If row.Field(Of Boolean)(ServiceItem_List.Fields.HASSOFTWARECODE) Then
-                grid.AddGroupColumn(ServiceItemFailureCategory_List.Fields.SOFTWARECODEREPORTTEXT, RalnoRo.Reporting.Constants.ColumnType.Text, , "Requires Report Code?")
+                grid.AddGroupColumn(ServiceItemFailureCategory_List.Fields.SOFTWARECODEREPORTTEXT, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , "Requires Report Code?")
             End If
             If row.Field(Of Boolean)(ServiceItem_List.Fields.ISAUTODESTRUCTIONAPPROVEDONCRITICALFAIL) Then
-                grid.AddGroupColumn(ServiceItemFailureCategory_List.Fields.AUTODESTRUCTIONAPPROVEDONCRITICALFAILREPORTTEXT, RalnoRo.Reporting.Constants.ColumnType.Text, , "Approve Destruction on Critical Fail?")
+                grid.AddGroupColumn(ServiceItemFailureCategory_List.Fields.AUTODESTRUCTIONAPPROVEDONCRITICALFAILREPORTTEXT, RalnoRo.Reporting.Constants.ColumnType.TextColumn, , "Approve Destruction on Critical Fail?")
             End If
 
             ' Detail columns are drawn in dim grey to set them apart from the step's title and
@@ -119,13 +119,13 @@ Namespace Global.GALROREN.Common.Reports.ServiceContract.Custom
             Dim DetailColour As Drawing.Color = Drawing.Color.DimGray
             ' No width is given here, unlike the fixed 120 and 75 widths of the columns that
             ' follow.
-            grid.AddColumn(ServiceItemFailureCategory_List.Fields.FAILURECATEGORYNAME, RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , "Failure Category",,,,,,,,,,,,, DetailColour)
-            grid.AddColumn(ServiceItemFailureCategory_List.Fields.FAILURETYPENAME, RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , "Failure Type",,,120,,,,,,,,,, DetailColour)
-            grid.AddColumn(ServiceItemFailureCategory_List.Fields.ISREPAIRABLE, RalnoRo.Reporting.Constants.ColumnType.Bit, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , "Repairable?",,,75,,,,,,,,,, DetailColour)
-            grid.AddColumn(ServiceItemFailureCategory_List.Fields.ISWARRANTY, RalnoRo.Reporting.Constants.ColumnType.Bit, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , $"Warranty{vbNewLine}Failure?",,,75,,,,,,,,,, DetailColour)
-            grid.AddColumn(ServiceItemFailureCategory_List.Fields.WARRANTYYEAR, RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , $"Warranty{vbNewLine}Years",,,75,,,,,,,,,, DetailColour)
-            grid.AddColumn(ServiceItemFailureCategory_List.Fields.ISACTIVE, RalnoRo.Reporting.Constants.ColumnType.Bit, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , "Active?",,,75,,,,,,,,,, DetailColour)
-            _report.AddSection(grid, Constants.SpacerType.MultiRow)
+            grid.AddColumn(ServiceItemFailureCategory_List.Fields.FAILURECATEGORYNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , "Failure Category",,,,,,,,,,,,, DetailColour)
+            grid.AddColumn(ServiceItemFailureCategory_List.Fields.FAILURETYPENAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , "Failure Type",,,120,,,,,,,,,, DetailColour)
+            grid.AddColumn(ServiceItemFailureCategory_List.Fields.ISREPAIRABLE, RalnoRo.Reporting.Constants.ColumnType.CheckboxColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , "Repairable?",,,75,,,,,,,,,, DetailColour)
+            grid.AddColumn(ServiceItemFailureCategory_List.Fields.ISWARRANTY, RalnoRo.Reporting.Constants.ColumnType.CheckboxColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , $"Warranty{vbNewLine}Failure?",,,75,,,,,,,,,, DetailColour)
+            grid.AddColumn(ServiceItemFailureCategory_List.Fields.WARRANTYYEAR, RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , $"Warranty{vbNewLine}Years",,,75,,,,,,,,,, DetailColour)
+            grid.AddColumn(ServiceItemFailureCategory_List.Fields.ISACTIVE, RalnoRo.Reporting.Constants.ColumnType.CheckboxColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, , "Active?",,,75,,,,,,,,,, DetailColour)
+            _report.AddSection(grid, Constants.SpacerType.Full)
         End Sub
 
 #End Region

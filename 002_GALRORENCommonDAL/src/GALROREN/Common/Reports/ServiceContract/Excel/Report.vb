@@ -53,25 +53,25 @@ Namespace Global.GALROREN.Common.Reports.ServiceContract.Excel
         Private Sub ServiceContract_ListGrid()
             ' The grid and the report share the same data table, so each contract row becomes one
             ' grid row.
-            Dim grid = New RalnoRo.Reporting.Sections.GridSection(_report.PageType, _serviceContract_ListCacheItem.Data, RalnoRo.Reporting.Constants.AbstractBorderType.AllRows)
+            Dim grid = New RalnoRo.Reporting.Sections.GridSection(_report.PageType, _serviceContract_ListCacheItem.Data, RalnoRo.Reporting.Constants.AbstractBorderType.HorizontalLines)
 
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.CLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Left, "Client", , , 90)
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICETYPENAME, RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Left, "Service" & vbNewLine & "Type", , , 90)
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.ASSETTYPENAME, RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Left, "Asset" & vbNewLine & "Type", , , 90)
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICECONTRACTREF, RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Left, "Service Contract" & vbNewLine & "Ref", , , 90)
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICECONTRACTNAME, RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Left, "Service Contract" & vbNewLine & "Account", , , 120)
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICEITEMCOUNT, RalnoRo.Reporting.Constants.ColumnType.Integer, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Right, "No of" & vbNewLine & "Service Steps", , , 60, , , "{0:n0}")
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.CLIENTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Client", , , 90)
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICETYPENAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Service" & vbNewLine & "Type", , , 90)
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.ASSETTYPENAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Asset" & vbNewLine & "Type", , , 90)
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICECONTRACTREF, RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Service Contract" & vbNewLine & "Ref", , , 90)
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICECONTRACTNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Service Contract" & vbNewLine & "Account", , , 120)
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICEITEMCOUNT, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleRight, "No of" & vbNewLine & "Service Steps", , , 60, , , "{0:n0}")
             ' This is the only column with a total. All other counts have no summary. "{0:n0}"
             ' shows whole numbers with group separators, e.g. 12345 as "12,345".
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICECONTRACTITEMACTIVECOUNT, RalnoRo.Reporting.Constants.ColumnType.Integer, RalnoRo.Reporting.Constants.ColumnSummaryType.Sum, RalnoRo.Reporting.Constants.AlignmentH.Right, "No of" & vbNewLine & "Quarantine Assets", , , 90, , , "{0:n0}")
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICECONTRACTASSIGNMENTCOUNT, RalnoRo.Reporting.Constants.ColumnType.Integer, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Right, "No of" & vbNewLine & "Assignments", , , 90, , , "{0:n0}")
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.STOREAFTERDAYS, RalnoRo.Reporting.Constants.ColumnType.Integer, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Right, "Store" & vbNewLine & "After Days", , , 90, , , "{0:n0}")
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICECONTRACTITEMACTIVECOUNT, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.Sum, RalnoRo.Reporting.Constants.AlignmentH.MiddleRight, "No of" & vbNewLine & "Quarantine Assets", , , 90, , , "{0:n0}")
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICECONTRACTASSIGNMENTCOUNT, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleRight, "No of" & vbNewLine & "Assignments", , , 90, , , "{0:n0}")
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.STOREAFTERDAYS, RalnoRo.Reporting.Constants.ColumnType.MaskedColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleRight, "Store" & vbNewLine & "After Days", , , 90, , , "{0:n0}")
             ' Bit columns render the Default and Active flags of each row. They do not show the
             ' filter values passed in.
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.ISDEFAULT, RalnoRo.Reporting.Constants.ColumnType.Bit, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Center, "Default?", , , 60)
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.ISACTIVE, RalnoRo.Reporting.Constants.ColumnType.Bit, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Center, "Active?", , , 60)
-            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICECONTRACTSTATUSNAME, RalnoRo.Reporting.Constants.ColumnType.Text, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.Left, "Status", , , 120)
-            _report.AddSection(grid, RalnoRo.Reporting.Constants.SpacerType.MultiRow)
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.ISDEFAULT, RalnoRo.Reporting.Constants.ColumnType.CheckboxColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Default?", , , 60)
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.ISACTIVE, RalnoRo.Reporting.Constants.ColumnType.CheckboxColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleCenter, "Active?", , , 60)
+            grid.AddColumn(DAL.Silos.ServiceContract_List.Fields.SERVICECONTRACTSTATUSNAME, RalnoRo.Reporting.Constants.ColumnType.TextColumn, RalnoRo.Reporting.Constants.ColumnSummaryType.None, RalnoRo.Reporting.Constants.AlignmentH.MiddleLeft, "Status", , , 120)
+            _report.AddSection(grid, RalnoRo.Reporting.Constants.SpacerType.Full)
         End Sub
 
 #End Region

@@ -31,7 +31,7 @@ Public Class Report
   Public Sub New(ByVal documentFileName As String, ByVal ServiceContractID As Integer?)
     Me.DocumentFileName = documentFileName
     _serviceContractID = ServiceContractID
-    _serviceContractItem_ListCacheItem = Common.Helpers.APSV.DataLayer.ServiceContractItem_List.Get(_serviceContractID, False, False)
+    _serviceContractItem_ListCacheItem = GALROREN.Common.Helpers.APSV.DataLayer.ServiceContractItem_List.Get(_serviceContractID, False, False)
     ' Throwing here means a constructed report always holds a successful cache item, so
     ' GenerateReport does not check it again.
     If (_serviceContractItem_ListCacheItem.Success = False) Then
@@ -57,13 +57,13 @@ Public Class Report
 
 #Region " ServiceContractItem_ListGrid "
   Private Sub ServiceContractItem_ListGrid()
-    Dim reportSection As New GridSection(_report.PageType, _serviceContractItem_ListCacheItem.Data, AbstractBorderType.Both, False, 8, False, Nothing, False, False, "Total")
+    Dim reportSection As New GridSection(_report.PageType, _serviceContractItem_ListCacheItem.Data, AbstractBorderType.All, False, 8, False, Nothing, False, False, "Total")
 
     ' The four column widths add up to 640.
-    reportSection.AddColumn(DAL.Silos.ServiceContractItem_List.Fields.ASSETSERIALNO, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Serial No", "", Nothing, 120)
-    reportSection.AddColumn(DAL.Silos.ServiceContractItem_List.Fields.ASSETTYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Asset Type", "", Nothing, 200)
-    reportSection.AddColumn(DAL.Silos.ServiceContractItem_List.Fields.ADDEDTEXT, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Added By", "", Nothing, 160)
-    reportSection.AddColumn(DAL.Silos.ServiceContractItem_List.Fields.REMOVEDTEXT, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Removed By", "", Nothing, 160)
+    reportSection.AddColumn(DAL.Silos.ServiceContractItem_List.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Serial No", "", Nothing, 120)
+    reportSection.AddColumn(DAL.Silos.ServiceContractItem_List.Fields.ASSETTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Type", "", Nothing, 200)
+    reportSection.AddColumn(DAL.Silos.ServiceContractItem_List.Fields.ADDEDTEXT, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Added By", "", Nothing, 160)
+    reportSection.AddColumn(DAL.Silos.ServiceContractItem_List.Fields.REMOVEDTEXT, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Removed By", "", Nothing, 160)
 
     _report.AddSection(reportSection)
   End Sub

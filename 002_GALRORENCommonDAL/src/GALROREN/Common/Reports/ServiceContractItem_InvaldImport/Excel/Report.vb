@@ -29,7 +29,7 @@ Public Class Report
     Me.DocumentFileName = documentFileName
     _serviceContractID = ServiceContractID
     ' A Nothing ID is passed to the data layer unchanged.
-    _serviceContractItem_InvalidImportCacheItem = Common.Helpers.APSV.DataLayer.ServiceContractItem_InvalidImport.Get(_serviceContractID)
+    _serviceContractItem_InvalidImportCacheItem = GALROREN.Common.Helpers.APSV.DataLayer.ServiceContractItem_InvalidImport.Get(_serviceContractID)
     ' Throwing here means a constructed report always holds a successful cache item, so
     ' GenerateReport does not check it again.
     If (_serviceContractItem_InvalidImportCacheItem.Success = False) Then
@@ -55,15 +55,15 @@ Public Class Report
 
 #Region " ServiceContractItem_InvalidImportGrid "
   Private Sub ServiceContractItem_InvalidImportGrid()
-    Dim reportSection As New GridSection(_report.PageType, _serviceContractItem_InvalidImportCacheItem.Data, AbstractBorderType.Both, False, 8, False, Nothing, False, False, "Total")
+    Dim reportSection As New GridSection(_report.PageType, _serviceContractItem_InvalidImportCacheItem.Data, AbstractBorderType.All, False, 8, False, Nothing, False, False, "Total")
 
     ' "{0:n0}" adds group separators, so row 1204 shows as 1,204 under an English culture. Far
     ' alignment keeps the digits lined up.
-    reportSection.AddColumn(DAL.Silos.ServiceContractItem_InvalidImport.Fields.ROWNO, ColumnType.Int32, ColumnSummaryType.None, AlignmentH.Far, "Excel" & vbNewLine & "Row No", "", Nothing, 90, , , "{0:n0}")
-    reportSection.AddColumn(DAL.Silos.ServiceContractItem_InvalidImport.Fields.ASSETSERIALNO, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Serial No", "", Nothing, 120)
-    reportSection.AddColumn(DAL.Silos.ServiceContractItem_InvalidImport.Fields.ASSETTYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Asset Type", "", Nothing, 160)
+    reportSection.AddColumn(DAL.Silos.ServiceContractItem_InvalidImport.Fields.ROWNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Excel" & vbNewLine & "Row No", "", Nothing, 90, , , "{0:n0}")
+    reportSection.AddColumn(DAL.Silos.ServiceContractItem_InvalidImport.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Serial No", "", Nothing, 120)
+    reportSection.AddColumn(DAL.Silos.ServiceContractItem_InvalidImport.Fields.ASSETTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Type", "", Nothing, 160)
     ' The error message gets 500 of the 870 total width.
-    reportSection.AddColumn(DAL.Silos.ServiceContractItem_InvalidImport.Fields.ERRORMESSAGE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Near, "Error Message", "", Nothing, 500)
+    reportSection.AddColumn(DAL.Silos.ServiceContractItem_InvalidImport.Fields.ERRORMESSAGE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Error Message", "", Nothing, 500)
 
     _report.AddSection(reportSection)
   End Sub

@@ -74,9 +74,9 @@ Namespace Global.GALROREN.Common.Reports.StockLocationLabel_DeliveryPallet.Custo
 		Private Sub DetailsSection()
 			' Sections print in the order added, so the order number comes first and largest. A
 			' null order number prints as an empty line.
-			_report.AddTextSection(_salesOrderNo.ToString, Nothing, Constants.AlignmentH.Center, Constants.AbstractBorderType.None, True, False, 90,,,,,,,, Constants.SpacerType.None)
+			_report.AddTextSection(_salesOrderNo.ToString, Nothing, Constants.AlignmentH.MiddleCenter, Constants.AbstractBorderType.None, True, False, 90,,,,,,,, Constants.SpacerType.None)
 
-			_report.AddTextSection("Please use cut resistant gloves when opening the box", Nothing, Constants.AlignmentH.Center, Constants.AbstractBorderType.None, False, False, 11,,,,,,,, Constants.SpacerType.Before)
+			_report.AddTextSection("Please use cut resistant gloves when opening the box", Nothing, Constants.AlignmentH.MiddleCenter, Constants.AbstractBorderType.None, False, False, 11,,,,,,,, Constants.SpacerType.Full)
 
 			' Bound to the whole loaded table, which the constructor limited to one row, so each
 			' item reads that row's field.
@@ -96,7 +96,7 @@ Namespace Global.GALROREN.Common.Reports.StockLocationLabel_DeliveryPallet.Custo
 			' eye.
 			_report.AddImage(New Bitmap(New NetBarcode.Barcode(_stockLocationName, NetBarcode.Type.Code128, False, 350, 120).GetImage))
 
-			_report.AddTextSection(_stockLocationName, Nothing, Constants.AlignmentH.Center, Constants.AbstractBorderType.None, False, False, 30,,,,,,,, Constants.SpacerType.After)
+			_report.AddTextSection(_stockLocationName, Nothing, Constants.AlignmentH.MiddleCenter, Constants.AbstractBorderType.None, False, False, 30,,,,,,,, Constants.SpacerType.Full)
 		End Sub
 	End Class
 End Namespace

@@ -71,7 +71,7 @@ Namespace Global.GALROREN.Common.Reports.StockLocationLabel_DispatchPallet.Custo
 		''' </summary>
 		Private Sub DetailsSection()
 			' First section, so the dispatch order text heads the label.
-			_report.AddTextSection(_dispatchOrderNoText,, Constants.AlignmentH.Center, Constants.AbstractBorderType.None, False, False, 40,,,,,,,, Constants.SpacerType.Before)
+			_report.AddTextSection(_dispatchOrderNoText,, Constants.AlignmentH.MiddleCenter, Constants.AbstractBorderType.None, False, False, 40,,,,,,,, Constants.SpacerType.Full)
 
 			' The table holds a single row, so every item below shows that row's value.
 			Dim LS As New ListSection(_report.PageType, _StockLocation_DispatchPalletLabelCacheItem.Data, Nothing, 20,,, 10)
@@ -91,7 +91,7 @@ Namespace Global.GALROREN.Common.Reports.StockLocationLabel_DispatchPallet.Custo
 			' barcode.
 			_report.AddImage(New Bitmap(New NetBarcode.Barcode(_stockLocationName, NetBarcode.Type.Code128, False, 350, 200).GetImage))
 
-			_report.AddTextSection(_stockLocationName,, Constants.AlignmentH.Center, Constants.AbstractBorderType.None, False, False, 25,,,,,,,, Constants.SpacerType.After)
+			_report.AddTextSection(_stockLocationName,, Constants.AlignmentH.MiddleCenter, Constants.AbstractBorderType.None, False, False, 25,,,,,,,, Constants.SpacerType.Full)
 		End Sub
 	End Class
 End Namespace

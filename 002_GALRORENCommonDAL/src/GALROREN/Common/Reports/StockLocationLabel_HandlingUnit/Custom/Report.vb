@@ -68,17 +68,17 @@ Namespace Global.GALROREN.Common.Reports.StockLocationLabel_HandlingUnit.Custom
 		''' Detailed section of the report.
 		''' </summary>
 		Private Sub DetailsSection()
-			_report.AddTextSection(_compositeClientName, Nothing, Constants.AlignmentH.Center, Constants.AbstractBorderType.None, False, False, 20,,,,,,,, Constants.SpacerType.Before)
+			_report.AddTextSection(_compositeClientName, Nothing, Constants.AlignmentH.MiddleCenter, Constants.AbstractBorderType.None, False, False, 20,,,,,,,, Constants.SpacerType.Full)
 
 			' Separates the client text from the barcode.
 			_report.AddVerticalSpacerSection(1, 20)
 
 			' The barcode is built without a size, and its placement and size are given to
 			' AddImage instead.
-			_report.AddImage(New Bitmap(New NetBarcode.Barcode(_stockLocationName, NetBarcode.Type.Code128, False).GetImage), Nothing, Constants.AlignmentH.Center, 1, 450, 200)
+			_report.AddImage(New Bitmap(New NetBarcode.Barcode(_stockLocationName, NetBarcode.Type.Code128, False).GetImage), Nothing, Constants.AlignmentH.MiddleCenter, 1, 450, 200)
 
 			' Repeats the barcoded name in readable text under the image.
-			_report.AddTextSection(_stockLocationName, Nothing, Constants.AlignmentH.Center, Constants.AbstractBorderType.None, False, False, 30,,,,,,,, Constants.SpacerType.Before)
+			_report.AddTextSection(_stockLocationName, Nothing, Constants.AlignmentH.MiddleCenter, Constants.AbstractBorderType.None, False, False, 30,,,,,,,, Constants.SpacerType.Full)
 		End Sub
 	End Class
 End Namespace

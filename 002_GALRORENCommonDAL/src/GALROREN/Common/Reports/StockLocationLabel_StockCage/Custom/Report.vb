@@ -67,16 +67,16 @@ Namespace Global.GALROREN.Common.Reports.StockLocationLabel_StockCage.Custom
 		''' Detailed section of the report.
 		''' </summary>
 		Private Sub DetailsSection()
-			_report.AddTextSection(_compositeClientName, Nothing, Constants.AlignmentH.Center, Constants.AbstractBorderType.None, False, False, 20,,,,,,,, Constants.SpacerType.Before)
+			_report.AddTextSection(_compositeClientName, Nothing, Constants.AlignmentH.MiddleCenter, Constants.AbstractBorderType.None, False, False, 20,,,,,,,, Constants.SpacerType.Full)
 
 			' Gap between the client text and the barcode.
 			_report.AddVerticalSpacerSection(1, 20)
 
 			' The barcode has no size of its own here, so AddImage sets its placement and size.
-			_report.AddImage(New Bitmap(New NetBarcode.Barcode(_stockLocationName, NetBarcode.Type.Code128, False).GetImage), Nothing, Constants.AlignmentH.Center, 1, 450, 200)
+			_report.AddImage(New Bitmap(New NetBarcode.Barcode(_stockLocationName, NetBarcode.Type.Code128, False).GetImage), Nothing, Constants.AlignmentH.MiddleCenter, 1, 450, 200)
 
 			' Readable copy of the barcoded name, printed below the image.
-			_report.AddTextSection(_stockLocationName, Nothing, Constants.AlignmentH.Center, Constants.AbstractBorderType.None, False, False, 20,,,,,,,, Constants.SpacerType.Before)
+			_report.AddTextSection(_stockLocationName, Nothing, Constants.AlignmentH.MiddleCenter, Constants.AbstractBorderType.None, False, False, 20,,,,,,,, Constants.SpacerType.Full)
 		End Sub
 	End Class
 End Namespace

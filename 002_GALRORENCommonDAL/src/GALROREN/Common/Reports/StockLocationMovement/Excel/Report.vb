@@ -35,7 +35,7 @@ Namespace Global.GALROREN.Common.Reports.StockLocationMovement.Excel
             ' Get takes the stocktake ID first, the reverse of this constructor's parameter order,
             ' so keep the two in step. A failed load throws here rather than leaving
             ' GenerateReport without data.
-            If Not _stockLocationMovement_StocktakeListCacheItem.Success Then Throw New Common.Structures.CacheItemException(_stockLocationMovement_StocktakeListCacheItem)
+            If Not _stockLocationMovement_StocktakeListCacheItem.Success Then Throw New GALROREN.Common.Structures.CacheItemException(_stockLocationMovement_StocktakeListCacheItem)
         End Sub
 
         ''' <summary>
@@ -51,21 +51,21 @@ Namespace Global.GALROREN.Common.Reports.StockLocationMovement.Excel
         End Function
 
         Private Sub StockLocationMovement_StocktakeListGrid()
-            Dim grid As GridSection = New GridSection(_report.PageType, _stockLocationMovement_StocktakeListCacheItem.Data, BorderType.AllInside, useTotalLines:=False, defaultFontSize:=8)
+            Dim grid As GridSection = New GridSection(_report.PageType, _stockLocationMovement_StocktakeListCacheItem.Data, AbstractBorderType.All, fontSize:=8)
 
-            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.MOVEMENTTYPENAME, header:="Movement Type", horizontalAlignment:=AlignmentH.Left, width:=90)
-            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.ITEMSTOCKLOCATIONNAME, header:="Stock Item", horizontalAlignment:=AlignmentH.Left, width:=150)
+            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.MOVEMENTTYPENAME, caption:="Movement Type", alignment:=AlignmentH.MiddleLeft, width:=90)
+            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.ITEMSTOCKLOCATIONNAME, caption:="Stock Item", alignment:=AlignmentH.MiddleLeft, width:=150)
             ' vbCrLf puts a line break in the header text, giving a two-line heading.
-            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.FROMLOCATIONNAME, header:="From" & vbCrLf & "Location", horizontalAlignment:=AlignmentH.Left, width:=150)
-            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.FROMSTOCKLOCATIONSTOCKLOCATIONNAME, header:="From" & vbCrLf & "Stock Location", horizontalAlignment:=AlignmentH.Left, width:=150)
-            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.FROMHANDLINGUNITSTOCKLOCATIONNAME, header:="From" & vbCrLf & "Handling Unit", horizontalAlignment:=AlignmentH.Left, width:=150)
-            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.TOLOCATIONNAME, header:="To" & vbCrLf & "Location", horizontalAlignment:=AlignmentH.Left, width:=150)
-            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.TOSTOCKLOCATIONSTOCKLOCATIONNAME, header:="To" & vbCrLf & "Stock Location", horizontalAlignment:=AlignmentH.Left, width:=150)
-            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.TOHANDLINGUNITSTOCKLOCATIONNAME, header:="To" & vbCrLf & "Handling Unit", horizontalAlignment:=AlignmentH.Left, width:=150)
-            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.ADDEDTEXT, header:="Movement By", horizontalAlignment:=AlignmentH.Left, width:=150)
-            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.STOCKTAKEITEMSTATUSNAME, header:="Status", horizontalAlignment:=AlignmentH.Left, width:=150)
+            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.FROMLOCATIONNAME, caption:="From" & vbCrLf & "Location", alignment:=AlignmentH.MiddleLeft, width:=150)
+            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.FROMSTOCKLOCATIONSTOCKLOCATIONNAME, caption:="From" & vbCrLf & "Stock Location", alignment:=AlignmentH.MiddleLeft, width:=150)
+            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.FROMHANDLINGUNITSTOCKLOCATIONNAME, caption:="From" & vbCrLf & "Handling Unit", alignment:=AlignmentH.MiddleLeft, width:=150)
+            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.TOLOCATIONNAME, caption:="To" & vbCrLf & "Location", alignment:=AlignmentH.MiddleLeft, width:=150)
+            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.TOSTOCKLOCATIONSTOCKLOCATIONNAME, caption:="To" & vbCrLf & "Stock Location", alignment:=AlignmentH.MiddleLeft, width:=150)
+            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.TOHANDLINGUNITSTOCKLOCATIONNAME, caption:="To" & vbCrLf & "Handling Unit", alignment:=AlignmentH.MiddleLeft, width:=150)
+            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.ADDEDTEXT, caption:="Movement By", alignment:=AlignmentH.MiddleLeft, width:=150)
+            Call grid.AddColumn(StockLocationMovement_StocktakeList.Fields.STOCKTAKEITEMSTATUSNAME, caption:="Status", alignment:=AlignmentH.MiddleLeft, width:=150)
 
-            Call _report.AddSection(grid, SpacerType.OneLine)
+            Call _report.AddSection(grid, SpacerType.Full)
         End Sub
 
     End Class

@@ -55,7 +55,7 @@ Namespace Global.GALROREN.Common.Reports.StockLocation_HandlingUnit.Excel
             ' Get's arguments are positional and ordered differently from this constructor, with
             ' IsActive first and IsInternal sixth. Reorder both together. A failed load throws
             ' here, so GenerateReport can rely on Data.
-            If Not _stockLocation_HandlingUnitListCacheItem.Success Then Throw New Common.Structures.CacheItemException(_stockLocation_HandlingUnitListCacheItem)
+            If Not _stockLocation_HandlingUnitListCacheItem.Success Then Throw New GALROREN.Common.Structures.CacheItemException(_stockLocation_HandlingUnitListCacheItem)
         End Sub
 
         ''' <summary>
@@ -71,19 +71,19 @@ Namespace Global.GALROREN.Common.Reports.StockLocation_HandlingUnit.Excel
         End Function
 
         Private Sub StockLocation_HandlingUnitListGrid()
-            Dim grid As GridSection = New GridSection(_report.PageType, _stockLocation_HandlingUnitListCacheItem.Data, BorderType.AllInside, useTotalLines:=False, defaultFontSize:=8)
-            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.STOCKLOCATIONNAME, header:="Handling Unit Ref", horizontalAlignment:=AlignmentH.Left, width:=140)
-            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.LOCATIONNAME, header:="Location", horizontalAlignment:=AlignmentH.Left, width:=120)
-            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.PARENTSTOCKLOCATIONNAME, header:="Stock" & vbCrLf & "Location", horizontalAlignment:=AlignmentH.Left, width:=140)
+            Dim grid As GridSection = New GridSection(_report.PageType, _stockLocation_HandlingUnitListCacheItem.Data, AbstractBorderType.All, fontSize:=8)
+            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.STOCKLOCATIONNAME, caption:="Handling Unit Ref", alignment:=AlignmentH.MiddleLeft, width:=140)
+            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.LOCATIONNAME, caption:="Location", alignment:=AlignmentH.MiddleLeft, width:=120)
+            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.PARENTSTOCKLOCATIONNAME, caption:="Stock" & vbCrLf & "Location", alignment:=AlignmentH.MiddleLeft, width:=140)
             ' "{0:n0}" shows whole numbers with group separators, for example 12345 as "12,345"
             ' under an English culture.
-            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.STOCKCAGECOUNT, ColumnType.Number, header:="No of" & vbCrLf & "Stock Cages", horizontalAlignment:=AlignmentH.Right, width:=60, numberFormat:="{0:n0}", summaryType:=ColumnSummaryType.SUM)
-            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.ASSETCOUNT, ColumnType.Number, header:="No of" & vbCrLf & "Assets", horizontalAlignment:=AlignmentH.Right, width:=60, numberFormat:="{0:n0}", summaryType:=ColumnSummaryType.SUM)
-            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.ISACTIVE, ColumnType.Boolean, header:="Active?", horizontalAlignment:=AlignmentH.Centre, width:=60)
-            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.ISINTERNAL, ColumnType.Boolean, header:="Internal" & vbCrLf & "Use Only?", horizontalAlignment:=AlignmentH.Centre, width:=60)
-            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.CONSIGNMENTCLIENTNAME, header:="Consignment" & vbCrLf & "Client", horizontalAlignment:=AlignmentH.Left, width:=200)
-            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.ADDEDTEXT, header:="Created By", horizontalAlignment:=AlignmentH.Left, width:=120)
-            Call _report.AddSection(grid, SpacerType.OneLine)
+            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.STOCKCAGECOUNT, ColumnType.MaskedColumn, caption:="No of" & vbCrLf & "Stock Cages", alignment:=AlignmentH.MiddleRight, width:=60, format:="{0:n0}", columnSummaryType:=ColumnSummaryType.SUM)
+            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.ASSETCOUNT, ColumnType.MaskedColumn, caption:="No of" & vbCrLf & "Assets", alignment:=AlignmentH.MiddleRight, width:=60, format:="{0:n0}", columnSummaryType:=ColumnSummaryType.SUM)
+            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.ISACTIVE, ColumnType.CheckboxColumn, caption:="Active?", alignment:=AlignmentH.MiddleCenter, width:=60)
+            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.ISINTERNAL, ColumnType.CheckboxColumn, caption:="Internal" & vbCrLf & "Use Only?", alignment:=AlignmentH.MiddleCenter, width:=60)
+            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.CONSIGNMENTCLIENTNAME, caption:="Consignment" & vbCrLf & "Client", alignment:=AlignmentH.MiddleLeft, width:=200)
+            Call grid.AddColumn(StockLocation_HandlingUnitList.Fields.ADDEDTEXT, caption:="Created By", alignment:=AlignmentH.MiddleLeft, width:=120)
+            Call _report.AddSection(grid, SpacerType.Full)
         End Sub
 
     End Class

@@ -38,7 +38,7 @@ Namespace Global.GALROREN.Common.Reports.StockLocation_Item.Excel
 
             'Get the data...
             _stockLocation_ItemReportListCacheItem = APSV.DataLayer.StockLocation_ItemReportList.Get(_hasAsset, _hasNoAsset, _locationID, _stockLocationStockLocationID, _stockLocationTypeID)
-            If Not _stockLocation_ItemReportListCacheItem.Success Then Throw New Common.Structures.CacheItemException(_stockLocation_ItemReportListCacheItem)
+            If Not _stockLocation_ItemReportListCacheItem.Success Then Throw New GALROREN.Common.Structures.CacheItemException(_stockLocation_ItemReportListCacheItem)
         End Sub
 
         ''' <summary>
@@ -54,18 +54,18 @@ Namespace Global.GALROREN.Common.Reports.StockLocation_Item.Excel
         End Function
 
         Private Sub StockLocation_ItemReportListGrid()
-            Dim grid As GridSection = New GridSection(_report.PageType, _stockLocation_ItemReportListCacheItem.Data, BorderType.AllInside, useTotalLines:=False, defaultFontSize:=8)
+            Dim grid As GridSection = New GridSection(_report.PageType, _stockLocation_ItemReportListCacheItem.Data, AbstractBorderType.All, fontSize:=8)
 
             ' The first three columns give no width, so they take whatever AddColumn uses when
             ' none is given. Only the asset count has a fixed width.
-            Call grid.AddColumn(StockLocation_ItemReportList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, header:="Stock Location", horizontalAlignment:=AlignmentH.Left)
-            Call grid.AddColumn(StockLocation_ItemReportList.Fields.STOCKLOCATIONTYPENAME, header:="Stock Location Type", horizontalAlignment:=AlignmentH.Left)
-            Call grid.AddColumn(StockLocation_ItemReportList.Fields.ITEMSTOCKLOCATIONNAME, header:="Ref", horizontalAlignment:=AlignmentH.Left)
+            Call grid.AddColumn(StockLocation_ItemReportList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, caption:="Stock Location", alignment:=AlignmentH.MiddleLeft)
+            Call grid.AddColumn(StockLocation_ItemReportList.Fields.STOCKLOCATIONTYPENAME, caption:="Stock Location Type", alignment:=AlignmentH.MiddleLeft)
+            Call grid.AddColumn(StockLocation_ItemReportList.Fields.ITEMSTOCKLOCATIONNAME, caption:="Ref", alignment:=AlignmentH.MiddleLeft)
             ' "{0:n0}" shows counts as whole numbers with group separators, for example 12345 as
             ' "12,345" under an English culture.
-            Call grid.AddColumn(StockLocation_ItemReportList.Fields.ASSETCOUNT, ColumnType.Number, header:="No of" & vbCrLf & "Assets", horizontalAlignment:=AlignmentH.Right, numberFormat:="{0:n0}", summaryType:=ColumnSummaryType.SUM, width:=120)
+            Call grid.AddColumn(StockLocation_ItemReportList.Fields.ASSETCOUNT, ColumnType.MaskedColumn, caption:="No of" & vbCrLf & "Assets", alignment:=AlignmentH.MiddleRight, format:="{0:n0}", columnSummaryType:=ColumnSummaryType.SUM, width:=120)
 
-            Call _report.AddSection(grid, SpacerType.OneLine)
+            Call _report.AddSection(grid, SpacerType.Full)
         End Sub
     End Class
 End Namespace

@@ -115,40 +115,40 @@ Namespace Global.GALROREN.Common.Reports.StockLocation_StockCage.Excel
 
       ' The grand totals row is labelled "Total". Only the assets column uses
       ' ColumnSummaryType.Sum, so that row holds the asset total and nothing else.
-      Dim _gridSection As New GridSection(_report.PageType, _stockLocation_StockCageListCacheItem.Data, AbstractBorderType.Light, False,
-                                          8, False, grandTotalsText:="Total")
+      Dim _gridSection As New GridSection(_report.PageType, _stockLocation_StockCageListCacheItem.Data, AbstractBorderType.HorizontalLines, False,
+                                          8, False, aggregateLeftHandSideText:="Total")
 
 
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Stock Cage Ref", width:=140)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.LOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Location", width:=120)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Stock Cage Ref", width:=140)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.LOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Location", width:=120)
       ' vbCrLf splits the header over two lines so the narrow column can stay narrow; the other
       ' two-part headers do the same.
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Stock" & vbCrLf & "Location", width:=140)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.HANDLINGUNITSTOCKLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Handling" & vbCrLf & "Unit", width:=140)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Stock" & vbCrLf & "Location", width:=140)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.HANDLINGUNITSTOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Handling" & vbCrLf & "Unit", width:=140)
       ' Layer counts are left without a summary, so only assets are totalled.
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.LAYERCOUNT, ColumnType.Integer, ColumnSummaryType.None, AlignmentH.Centre, "No of" & vbCrLf & "Layers", width:=60, format:="{0:n0}")
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.LAYERCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "No of" & vbCrLf & "Layers", width:=60, format:="{0:n0}")
       ' The "{0:n0}" format adds group separators and no decimals, so 12345 shows as "12,345"
       ' under a culture that uses commas.
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.ASSETCOUNT, ColumnType.Integer, ColumnSummaryType.Sum, AlignmentH.Centre, "No of" & vbCrLf & "Assets", width:=60, format:="{0:n0}")
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.WORKFLOWTYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Work Flow", width:=120)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.CONSIGNMENTCLIENTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Consignment" & vbCrLf & "Client", width:=200)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEOWNERCLIENTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Owner", width:=200)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGERETURNREASONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Return" & vbCrLf & "Reason", width:=200)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEASSETTYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Asset" & vbCrLf & "Type", width:=120)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEASSETSTATUSNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Asset" &
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.ASSETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleCenter, "No of" & vbCrLf & "Assets", width:=60, format:="{0:n0}")
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.WORKFLOWTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Work Flow", width:=120)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.CONSIGNMENTCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Consignment" & vbCrLf & "Client", width:=200)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEOWNERCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Owner", width:=200)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGERETURNREASONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Return" & vbCrLf & "Reason", width:=200)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEASSETTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset" & vbCrLf & "Type", width:=120)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEASSETSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset" &
                              vbCrLf & "Status", width:=180)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGESERVICECONTRACTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Service" & vbCrLf & "Contract", width:=200)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEASSETMODELNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Model", width:=140)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEMODELGROUPNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Model" & vbCrLf & "Group", width:=140)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEFAILURECATEGORYNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Critical" & vbCrLf & "Failure Category", width:=160)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGESERVICECONTRACTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Service" & vbCrLf & "Contract", width:=200)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEASSETMODELNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Model", width:=140)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEMODELGROUPNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Model" & vbCrLf & "Group", width:=140)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKCAGEFAILURECATEGORYNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Critical" & vbCrLf & "Failure Category", width:=160)
       ' The days-since columns come already computed in the data, not worked out from the date
       ' columns below.
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.DAYSSINCELASTASSETAUDITSTOCKTAKE, ColumnType.Integer, ColumnSummaryType.None, AlignmentH.Centre, "Days Since" & vbCrLf & "Last Asset Audit", width:=90, format:="{0:n0}")
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.DAYSSINCELASTNONASSETAUDITSTOCKTAKE, ColumnType.Integer, ColumnSummaryType.None, AlignmentH.Centre, "Days Since" & vbCrLf & "Last Stocktake", width:=90, format:="{0:n0}")
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.LASTASSETAUDITSTOCKTAKEDATE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Right, "Last" & vbCrLf & "Asset Audit Date", width:=120, format:="{0:dd MMM yyyy}")
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.LASTNONASSETAUDITSTOCKTAKEDATE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Right, "Last" & vbCrLf & "Stocktake Date", width:=100, format:="{0:dd MMM yyyy}")
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.ADDEDTEXT, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Created By", width:=120)
-      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKLOCATIONSTATUSNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Status", width:=100)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.DAYSSINCELASTASSETAUDITSTOCKTAKE, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Days Since" & vbCrLf & "Last Asset Audit", width:=90, format:="{0:n0}")
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.DAYSSINCELASTNONASSETAUDITSTOCKTAKE, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Days Since" & vbCrLf & "Last Stocktake", width:=90, format:="{0:n0}")
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.LASTASSETAUDITSTOCKTAKEDATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Last" & vbCrLf & "Asset Audit Date", width:=120, format:="{0:dd MMM yyyy}")
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.LASTNONASSETAUDITSTOCKTAKEDATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Last" & vbCrLf & "Stocktake Date", width:=100, format:="{0:dd MMM yyyy}")
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.ADDEDTEXT, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Created By", width:=120)
+      _gridSection.AddColumn(StockLocation_StockCageListDAL.Fields.STOCKLOCATIONSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Status", width:=100)
 
       _report.AddSection(_gridSection)
     End Sub

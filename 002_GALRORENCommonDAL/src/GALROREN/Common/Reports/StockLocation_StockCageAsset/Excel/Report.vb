@@ -52,26 +52,26 @@ Public Class Report : Implements IReport
 
     Private Sub Asset_StockCageListGrid()
 
-        Dim grid As New GridSection(_report.PageType, _asset_StockCageListCacheItem.Data, AbstractBorderType.Grid)
+        Dim grid As New GridSection(_report.PageType, _asset_StockCageListCacheItem.Data, AbstractBorderType.All)
 
-        grid.AddColumn(Asset_StockCageList.Fields.STOCKLAYERSTOCKLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Layer", , , 90)
-        grid.AddColumn(Asset_StockCageList.Fields.ASSETSERIALNO, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Serial No", , , 120)
-        grid.AddColumn(Asset_StockCageList.Fields.SERVICECONTRACTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Service Contract", , , 160)
-        grid.AddColumn(Asset_StockCageList.Fields.ASSETMATCHTYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Check In Status", , , 160)
-        grid.AddColumn(Asset_StockCageList.Fields.ASSETSTATUSNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Asset Status", , , 200)
-        grid.AddColumn(Asset_StockCageList.Fields.CRITICALFAILURECATEGORYNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Critical Failure Category", , , 160)
-        grid.AddColumn(Asset_StockCageList.Fields.CRITICALFAILSERVICEITEMSHORTNOTES, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Critical Failure Notes", , , 300)
+        grid.AddColumn(Asset_StockCageList.Fields.STOCKLAYERSTOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Layer", , , 90)
+        grid.AddColumn(Asset_StockCageList.Fields.ASSETSERIALNO, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Serial No", , , 120)
+        grid.AddColumn(Asset_StockCageList.Fields.SERVICECONTRACTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Service Contract", , , 160)
+        grid.AddColumn(Asset_StockCageList.Fields.ASSETMATCHTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Check In Status", , , 160)
+        grid.AddColumn(Asset_StockCageList.Fields.ASSETSTATUSNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Status", , , 200)
+        grid.AddColumn(Asset_StockCageList.Fields.CRITICALFAILURECATEGORYNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Critical Failure Category", , , 160)
+        grid.AddColumn(Asset_StockCageList.Fields.CRITICALFAILSERVICEITEMSHORTNOTES, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Critical Failure Notes", , , 300)
         ' vbCrLf puts the header on two lines, as in the other long headers below.
-        grid.AddColumn(Asset_StockCageList.Fields.COMPOSITEOWNERCLIENTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Owner" & vbCrLf & "(or Suggested)", , , 200)
-        grid.AddColumn(Asset_StockCageList.Fields.ASSETTYPENAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Asset Type", , , 140)
-        grid.AddColumn(Asset_StockCageList.Fields.ASSETMODELNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Model", , , 160)
-        grid.AddColumn(Asset_StockCageList.Fields.MODELGROUPNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Model" & vbCrLf & "Group", , , 120)
-        grid.AddColumn(Asset_StockCageList.Fields.MANUFACTURERNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Manufacturer", , , 160)
-        grid.AddColumn(Asset_StockCageList.Fields.CONSIGNMENTCLIENTNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Consignment" & vbCrLf & "Client", , , 200)
+        grid.AddColumn(Asset_StockCageList.Fields.COMPOSITEOWNERCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Owner" & vbCrLf & "(or Suggested)", , , 200)
+        grid.AddColumn(Asset_StockCageList.Fields.ASSETTYPENAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Asset Type", , , 140)
+        grid.AddColumn(Asset_StockCageList.Fields.ASSETMODELNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Model", , , 160)
+        grid.AddColumn(Asset_StockCageList.Fields.MODELGROUPNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Model" & vbCrLf & "Group", , , 120)
+        grid.AddColumn(Asset_StockCageList.Fields.MANUFACTURERNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Manufacturer", , , 160)
+        grid.AddColumn(Asset_StockCageList.Fields.CONSIGNMENTCLIENTNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Consignment" & vbCrLf & "Client", , , 200)
         ' "{0:f0}" prints order numbers with no group separator. For example, 12345 shows as
         ' "12345", not "12,345" as "{0:n0}" would give.
-        grid.AddColumn(Asset_StockCageList.Fields.SALESORDERNO, ColumnType.Integer, ColumnSummaryType.None, AlignmentH.Left, "Consignment" & vbCrLf & "Order No", , , 90, , , "{0:f0}")
-        grid.AddColumn(Asset_StockCageList.Fields.DISPATCHORDERNO, ColumnType.Integer, ColumnSummaryType.None, AlignmentH.Right, "Dispatch" & vbCrLf & "Order No", , , 90, , , "{0:f0}")
+        grid.AddColumn(Asset_StockCageList.Fields.SALESORDERNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Consignment" & vbCrLf & "Order No", , , 90, , , "{0:f0}")
+        grid.AddColumn(Asset_StockCageList.Fields.DISPATCHORDERNO, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Dispatch" & vbCrLf & "Order No", , , 90, , , "{0:f0}")
 
         _report.AddSection(grid, SpacerType.Line)
 

@@ -59,15 +59,15 @@ Public Class Report : Implements IReport
 
     Private Sub StockLocation_StockLocationListGrid()
 
-        Dim grid As New GridSection(_report.PageType, _stockLocation_StockLocationListCacheItem.Data, AbstractBorderType.Grid)
+        Dim grid As New GridSection(_report.PageType, _stockLocation_StockLocationListCacheItem.Data, AbstractBorderType.All)
 
-        grid.AddColumn(StockLocation_StockLocationList.Fields.STOCKLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Stock Location", , , 350)
-        grid.AddColumn(StockLocation_StockLocationList.Fields.ISACTIVE, ColumnType.Boolean, ColumnSummaryType.None, AlignmentH.Center, "Active?", , , 90)
-        grid.AddColumn(StockLocation_StockLocationList.Fields.ISEXCLUDEFROMSTORAGEINVOICING, ColumnType.Boolean, ColumnSummaryType.None, AlignmentH.Center, "Exclude From" & vbCrLf & "Storage Invoicing?", , , 100)
+        grid.AddColumn(StockLocation_StockLocationList.Fields.STOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Stock Location", , , 350)
+        grid.AddColumn(StockLocation_StockLocationList.Fields.ISACTIVE, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Active?", , , 90)
+        grid.AddColumn(StockLocation_StockLocationList.Fields.ISEXCLUDEFROMSTORAGEINVOICING, ColumnType.CheckboxColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Exclude From" & vbCrLf & "Storage Invoicing?", , , 100)
         ' "{0:n0}" adds group separators. For example, 1234 days shows as "1,234" in a culture
         ' that uses commas.
-        grid.AddColumn(StockLocation_StockLocationList.Fields.DAYSSINCELASTSTOCKTAKE, ColumnType.Integer, ColumnSummaryType.None, AlignmentH.Right, "Days Since" & vbCrLf & "Last Stocktake", , , 90, , , "{0:n0}")
-        grid.AddColumn(StockLocation_StockLocationList.Fields.LASTSTOCKTAKEDATE, ColumnType.String, ColumnSummaryType.None, AlignmentH.Center, "Last Stocktake" & vbCrLf & "Date", , , 120, , , "{0:dd MMM yyyy}")
+        grid.AddColumn(StockLocation_StockLocationList.Fields.DAYSSINCELASTSTOCKTAKE, ColumnType.MaskedColumn, ColumnSummaryType.None, AlignmentH.MiddleRight, "Days Since" & vbCrLf & "Last Stocktake", , , 90, , , "{0:n0}")
+        grid.AddColumn(StockLocation_StockLocationList.Fields.LASTSTOCKTAKEDATE, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleCenter, "Last Stocktake" & vbCrLf & "Date", , , 120, , , "{0:dd MMM yyyy}")
 
         _report.AddSection(grid, SpacerType.Line)
 

@@ -51,18 +51,18 @@ Public Class Report : Implements IReport
 
     Private Sub StockLocation_SummaryGrid()
 
-        Dim grid As New GridSection(_report.PageType, _stockLocation_SummaryCacheItem.Data, AbstractBorderType.Grid)
+        Dim grid As New GridSection(_report.PageType, _stockLocation_SummaryCacheItem.Data, AbstractBorderType.All)
 
         ' Only the name column gives no width, leaving it to the grid default. It carries no
         ' total.
-        grid.AddColumn(StockLocation_Summary.Fields.STOCKLOCATIONNAME, ColumnType.String, ColumnSummaryType.None, AlignmentH.Left, "Stock Location")
+        grid.AddColumn(DAL.Silos.StockLocation_Summary.Fields.STOCKLOCATIONNAME, ColumnType.TextColumn, ColumnSummaryType.None, AlignmentH.MiddleLeft, "Stock Location")
         ' Sum gives each count column a total across all rows. For example, locations holding 3
         ' and 5 units total 8, and a zero row adds nothing.
-        grid.AddColumn(StockLocation_Summary.Fields.HANDLINGUNITCOUNT, ColumnType.Integer, ColumnSummaryType.Sum, AlignmentH.Right, "No of" & vbCrLf & "Handling Units", , , 120, , , "{0:n0}")
-        grid.AddColumn(StockLocation_Summary.Fields.STOCKCAGENOHANDLINGUNITCOUNT, ColumnType.Integer, ColumnSummaryType.Sum, AlignmentH.Right, "No of" & vbCrLf & "Stock Cages Not in HU", , , 120, , , "{0:n0}")
-        grid.AddColumn(StockLocation_Summary.Fields.DISPATCHPALLETCOUNT, ColumnType.Integer, ColumnSummaryType.Sum, AlignmentH.Right, "No of" & vbCrLf & "Dispatch Pallets", , , 120, , , "{0:n0}")
-        grid.AddColumn(StockLocation_Summary.Fields.DELIVERYPALLETCOUNT, ColumnType.Integer, ColumnSummaryType.Sum, AlignmentH.Right, "No of" & vbCrLf & "Delivery Pallets", , , 120, , , "{0:n0}")
-        grid.AddColumn(StockLocation_Summary.Fields.ASSETCOUNT, ColumnType.Integer, ColumnSummaryType.Sum, AlignmentH.Right, "No of" & vbCrLf & "Assets", , , 120, , , "{0:n0}")
+        grid.AddColumn(DAL.Silos.StockLocation_Summary.Fields.HANDLINGUNITCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Handling Units", , , 120, , , "{0:n0}")
+        grid.AddColumn(DAL.Silos.StockLocation_Summary.Fields.STOCKCAGENOHANDLINGUNITCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Stock Cages Not in HU", , , 120, , , "{0:n0}")
+        grid.AddColumn(DAL.Silos.StockLocation_Summary.Fields.DISPATCHPALLETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Dispatch Pallets", , , 120, , , "{0:n0}")
+        grid.AddColumn(DAL.Silos.StockLocation_Summary.Fields.DELIVERYPALLETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Delivery Pallets", , , 120, , , "{0:n0}")
+        grid.AddColumn(DAL.Silos.StockLocation_Summary.Fields.ASSETCOUNT, ColumnType.MaskedColumn, ColumnSummaryType.Sum, AlignmentH.MiddleRight, "No of" & vbCrLf & "Assets", , , 120, , , "{0:n0}")
 
         _report.AddSection(grid, SpacerType.Line)
 

@@ -44,9 +44,9 @@ Public Class Report
 		Dim organisationGridSection As New Sections.GridSection(_report.PageType, _stocktakeAssetAudit_InvalidImportCacheItem.Data)
 		' ROWNO labels the row in the imported spreadsheet so a rejected row can be found there;
 		' "{0:f0}" drops decimals, e.g. 17.0 shows as "17".
-		organisationGridSection.AddColumn(DAL.Silos.StocktakeAssetAudit_InvalidImport.Fields.ROWNO, Constants.ColumnType.Integer, , Constants.AlignmentH.Right, "Excel" & ControlChars.NewLine & "Row No", , , 60, , , "{0:f0}")
-		organisationGridSection.AddColumn(DAL.Silos.StocktakeAssetAudit_InvalidImport.Fields.ASSETSERIALNO, Constants.ColumnType.TextBox, , Constants.AlignmentH.Left, "Serial No", , , 200)
-		organisationGridSection.AddColumn(DAL.Silos.StocktakeAssetAudit_InvalidImport.Fields.ERRORMESSAGE, Constants.ColumnType.TextBox, , Constants.AlignmentH.Left, "Error Message", , , 450)
+		organisationGridSection.AddColumn(DAL.Silos.StocktakeAssetAudit_InvalidImport.Fields.ROWNO, Constants.ColumnType.MaskedColumn, , Constants.AlignmentH.MiddleRight, "Excel" & ControlChars.NewLine & "Row No", , , 60, , , "{0:f0}")
+		organisationGridSection.AddColumn(DAL.Silos.StocktakeAssetAudit_InvalidImport.Fields.ASSETSERIALNO, Constants.ColumnType.TextColumn, , Constants.AlignmentH.MiddleLeft, "Serial No", , , 200)
+		organisationGridSection.AddColumn(DAL.Silos.StocktakeAssetAudit_InvalidImport.Fields.ERRORMESSAGE, Constants.ColumnType.TextColumn, , Constants.AlignmentH.MiddleLeft, "Error Message", , , 450)
 		_report.AddSection(organisationGridSection)
 	End Sub
 

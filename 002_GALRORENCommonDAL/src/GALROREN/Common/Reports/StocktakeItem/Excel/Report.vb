@@ -53,16 +53,16 @@ Public Class Report
 
 	Private Sub StocktakeItem_FullListGrid()
 		Dim organisationGridSection As New Sections.GridSection(_report.PageType, _stocktakeItem_FullListCacheItem.Data)
-		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, Constants.ColumnType.TextBox, , Constants.AlignmentH.Left, "Warehouse Stock Location", , , 150)
-		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.PARENTHANDLINGUNITSTOCKLOCATIONNAME, Constants.ColumnType.TextBox, , Constants.AlignmentH.Left, "Parent Handling Unit", , , 150)
-		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.STOCKLOCATIONNAME, Constants.ColumnType.TextBox, , Constants.AlignmentH.Left, "Stock Item", , , 150)
-		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.EXPECTEDSTOCKLOCATIONSTOCKLOCATIONFULLNAME, Constants.ColumnType.TextBox, , Constants.AlignmentH.Left, "Expected Stock Location", , , 150)
-		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.STOCKLOCATIONTYPENAME, Constants.ColumnType.TextBox, , Constants.AlignmentH.Left, "Stock Location Type", , , 90)
-		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.ADDEDBYUSERINITIALS, Constants.ColumnType.TextBox, , Constants.AlignmentH.Left, "Stocktake By", , , 90)
+		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, Constants.ColumnType.TextColumn, , Constants.AlignmentH.MiddleLeft, "Warehouse Stock Location", , , 150)
+		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.PARENTHANDLINGUNITSTOCKLOCATIONNAME, Constants.ColumnType.TextColumn, , Constants.AlignmentH.MiddleLeft, "Parent Handling Unit", , , 150)
+		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.STOCKLOCATIONNAME, Constants.ColumnType.TextColumn, , Constants.AlignmentH.MiddleLeft, "Stock Item", , , 150)
+		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.EXPECTEDSTOCKLOCATIONSTOCKLOCATIONFULLNAME, Constants.ColumnType.TextColumn, , Constants.AlignmentH.MiddleLeft, "Expected Stock Location", , , 150)
+		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.STOCKLOCATIONTYPENAME, Constants.ColumnType.TextColumn, , Constants.AlignmentH.MiddleLeft, "Stock Location Type", , , 90)
+		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.ADDEDBYUSERINITIALS, Constants.ColumnType.TextColumn, , Constants.AlignmentH.MiddleLeft, "Stocktake By", , , 90)
 		' Text column showing two-digit day, abbreviated month, four-digit year and 24-hour time,
 		' the same format as the asset report.
-		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.ADDEDDATETIME, Constants.ColumnType.TextBox, , Constants.AlignmentH.Centre, "Stocktake Date/Time", , , 140, , , "{0:dd MMM yyyy HH:mm}")
-		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.STOCKTAKEITEMSTATUSNAME, Constants.ColumnType.TextBox, , Constants.AlignmentH.Left, "Status", , , 90)
+		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.ADDEDDATETIME, Constants.ColumnType.TextColumn, , Constants.AlignmentH.MiddleCenter, "Stocktake Date/Time", , , 140, , , "{0:dd MMM yyyy HH:mm}")
+		organisationGridSection.AddColumn(StocktakeItem_FullList.Fields.STOCKTAKEITEMSTATUSNAME, Constants.ColumnType.TextColumn, , Constants.AlignmentH.MiddleLeft, "Status", , , 90)
 		_report.AddSection(organisationGridSection)
 	End Sub
 

@@ -153,159 +153,159 @@ Namespace Global.GALROREN.Common.Reports.UncagedAsset.Excel
 
          ' ASSETSERIALNO
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.ASSETSERIALNO,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Serial No", "",
                                                   Nothing, 120, Nothing, Nothing, Nothing)
 
          ' LOCATIONNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.LOCATIONNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Location", "",
                                                   Nothing, 90, Nothing, Nothing, Nothing)
 
          ' SERVICECONTRACTNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.SERVICECONTRACTNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Service" & vbCrLf & "Contract", "",
                                                   Nothing, 200, Nothing, Nothing, Nothing)
 
          ' ASSETMATCHTYPENAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.ASSETMATCHTYPENAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Check In" & vbCrLf & "Status", "",
                                                   Nothing, 120, Nothing, Nothing, Nothing)
 
          ' ASSETSTATUSNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.ASSETSTATUSNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Asset Status", "",
                                                   Nothing, 200, Nothing, Nothing, Nothing)
 
          ' WORKFLOWTYPENAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.WORKFLOWTYPENAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Workflow", "",
                                                   Nothing, 120, Nothing, Nothing, Nothing)
 
          ' RETURNREASONNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.RETURNREASONNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Return Reason", "",
                                                   Nothing, 160, Nothing, Nothing, Nothing)
 
          ' CONSIGNMENTCLIENTNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.CONSIGNMENTCLIENTNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Consignment" & vbCrLf & "Client", "",
                                                   Nothing, 160, Nothing, Nothing, Nothing)
 
          ' WEIGHBRIDGETICKETNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.WEIGHBRIDGETICKETNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Receipt" & vbCrLf & "Ref No", "",
                                                   Nothing, 80, Nothing, Nothing, Nothing)
 
          ' COMPOSITEDELIVERYDATE
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.COMPOSITEDELIVERYDATE,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Right,
+                                                  AlignmentH.MiddleRight,
                                                   "Arrival Date", "",
                                                   Nothing, 80, Nothing, Nothing, "{0:dd MMM yyyy}")
 
          ' OWNERCLIENTNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.OWNERCLIENTNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Owner", "",
                                                   Nothing, 160, Nothing, Nothing, Nothing)
 
          ' ASSETTYPENAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.ASSETTYPENAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Asset Type", "",
                                                   Nothing, 120, Nothing, Nothing, Nothing)
 
          ' ASSETMODELNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.ASSETMODELNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Model", "",
                                                   Nothing, 120, Nothing, Nothing, Nothing)
 
          ' MODELGROUPNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.MODELGROUPNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Model" & vbCrLf & "Group", "",
                                                   Nothing, 120, Nothing, Nothing, Nothing)
 
          ' MANUFACTURERNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.MANUFACTURERNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Manufacturer", "",
                                                   Nothing, 160, Nothing, Nothing, Nothing)
 
          ' BADGECLIENTNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.BADGECLIENTNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Badge", "",
                                                   Nothing, 160, Nothing, Nothing, Nothing)
 
          ' LABELCLIENTNAME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.LABELCLIENTNAME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Label", "",
                                                   Nothing, 160, Nothing, Nothing, Nothing)
 
          ' LASTPROCESSEDUSERINITIALS
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.LASTPROCESSEDUSERINITIALS,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Last Processed" & vbCrLf & "By", "",
                                                   Nothing, 90, Nothing, Nothing, Nothing)
 
          ' LASTPROCESSEDDATETIME
          _asset_MissingStockLocationIDGrid.AddColumn(GALROREN.Common.DAL.Silos.Asset_MissingStockLocationID.Fields.LASTPROCESSEDDATETIME,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Right,
+                                                  AlignmentH.MiddleRight,
                                                   "Last Processed" & vbCrLf & "Date/Time", "",
                                                   Nothing, 120, Nothing, Nothing, "{0:dd MMM yyyy HH:mm}")
 
          ' This is the only section in the report. Any new section added after it is placed below
          ' the grid.
-         _report.AddSection(_asset_MissingStockLocationIDGrid, RalnoRo.Reporting.Constants.SpacerType.Small)
+         _report.AddSection(_asset_MissingStockLocationIDGrid, RalnoRo.Reporting.Constants.SpacerType.Short)
 
       End Sub
 

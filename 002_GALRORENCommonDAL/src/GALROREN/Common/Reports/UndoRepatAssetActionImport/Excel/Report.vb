@@ -66,30 +66,30 @@ Namespace Global.GALROREN.Common.Reports.UndoRepatAssetActionImport.Excel
 
          ' ROWNO
          _undoRepatAssetAction_InvalidImportGrid.AddColumn(GALROREN.Common.DAL.Silos.UndoRepatAssetAction_InvalidImport.Fields.ROWNO,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_Numeric,
+                                                  RalnoRo.Reporting.Constants.ColumnType.MaskedColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Centre,
+                                                  AlignmentH.MiddleCenter,
                                                   "Excel" & vbCrLf & "Row No", "",
                                                   Nothing, 60, Nothing, Nothing, "{0:f0}")
 
          ' ASSETSERIALNO
          _undoRepatAssetAction_InvalidImportGrid.AddColumn(GALROREN.Common.DAL.Silos.UndoRepatAssetAction_InvalidImport.Fields.ASSETSERIALNO,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Serial No", "",
                                                   Nothing, 200, Nothing, Nothing, Nothing)
 
          ' ERRORMESSAGE
          _undoRepatAssetAction_InvalidImportGrid.AddColumn(GALROREN.Common.DAL.Silos.UndoRepatAssetAction_InvalidImport.Fields.ERRORMESSAGE,
-                                                  RalnoRo.Reporting.Constants.ColumnType.ReportDataType_String,
+                                                  RalnoRo.Reporting.Constants.ColumnType.TextColumn,
                                                   RalnoRo.Reporting.Constants.ColumnSummaryType.None,
-                                                  AlignmentH.Left,
+                                                  AlignmentH.MiddleLeft,
                                                   "Error Message", "",
                                                   Nothing, 850, Nothing, Nothing, Nothing)
 
          ' This is the only section, and it is added after all of its columns.
-         _report.AddSection(_undoRepatAssetAction_InvalidImportGrid, RalnoRo.Reporting.Constants.SpacerType.Small)
+         _report.AddSection(_undoRepatAssetAction_InvalidImportGrid, RalnoRo.Reporting.Constants.SpacerType.Short)
 
       End Sub
 

@@ -1,0 +1,122 @@
+Imports System.Collections.Concurrent
+Imports Microsoft.Data.SqlClient
+Imports GALROREN.Common.DAL.Constants
+Imports GALROREN.Common.DAL.Framework
+Imports GALROREN.Common.Helpers
+
+Namespace Silos.DBUserRole_SimpleList
+
+''' <summary>
+''' Reads the short user-role list through usp_GetDBUserRole_SimpleList.
+''' </summary>
+Public Class API
+    Private ReadOnly _appDbCredentials As AppDBCredentials
+    Friend Property CacheItemList As New BlockingCollection(Of CacheItem)
+    Friend Property CacheName As String = "DBUserRole_SimpleList"
+
+    ''' <summary>
+    ''' True only when exactly one cached item carries this ID.
+    ''' </summary>
+    Default Public ReadOnly Property CacheExists(id As Long) As Boolean
+        Get
+            Return CacheItemList.Where(Function(item) item.CacheItemID = id).Count = 1
+        End Get
+    End Property
+
+    Public Sub New(appDbCredentials As AppDBCredentials)
+        _appDbCredentials = appDbCredentials
+    End Sub
+
+    ''' <summary>
+    ''' Returns the cached rows for this role (all roles when Nothing), or loads them and caches them.
+    ''' </summary>
+    Public Function [Get](Optional UserRoleID As Integer? = Nothing) As CacheItem
+
+        Dim retObj As New CacheItem(UserRoleID)
+        retObj.ProcName = "usp_GetDBUserRole_SimpleList"
+        retObj.RootName = "DBUserRole_SimpleList"
+        retObj.RootDisplayName = "DBUserRole_SimpleList"
+
+        Dim callStack As String = Nothing
+        APSV.LastActivityDateTime = Date.Now
+
+        Try
+
+            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
+                CacheItemList.TryTake(item)
+            Next
+
+            For Each item In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime)
+                If Not GeneralHelpers.ExactMatch(item.UserRoleID, UserRoleID) Then Continue For
+
+                retObj = item
+                Exit For
+            Next
+
+
+            If retObj.MasterData Is Nothing Then
+                retObj.CacheItemID = Date.Now.Ticks
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16707)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16707)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(16707)
+
+                Dim conn As New Framework.Connection
+                Dim comm As SqlCommand
+                Dim adaptor As New SqlDataAdapter
+                Dim datatable As New DataTable
+
+                Dim cacheSW As Long = Date.Now.Ticks
+
+                retObj.Parameters = retObj.SQLParameters
+
+                Try
+                    APSV.ShowDALHourGlass?.Invoke
+
+                    If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
+                        Throw New Exception(conn.ConnectionError)
+                    End If
+                    comm = New SqlCommand With {.Connection = conn.Conn,
+                                                .CommandType = CommandType.StoredProcedure,
+                                                .CommandTimeout = retObj.QueryTimeout,
+                                                .CommandText = retObj.ProcName}
+
+                    comm.Parameters.AddRange(retObj.SQLParameters.ToArray)
+
+                    adaptor.SelectCommand = comm
+                    datatable.BeginLoadData()
+                    adaptor.Fill(datatable)
+                    datatable.EndLoadData()
+
+                    Dim rowCount As Integer = datatable.Rows.Count
+                    If rowCount > retObj.MaxRows Then
+                        retObj.IsMaxRows = True
+                        datatable = datatable.AsEnumerable.Take(retObj.MaxRows.Value).CopyToDataTable
+                    End If
+
+                    retObj.MasterData = datatable
+
+                    CacheItemList.Add(retObj)
+                    retObj.Finalise(callStack, cacheSW)
+                Catch sqlex As SqlException
+                    retObj.Finalise(callStack, cacheSW, , , sqlex)
+                Catch ex As Exception
+                    retObj.Finalise(callStack, cacheSW, , ex)
+                Finally
+                    If conn IsNot Nothing Then conn.CloseConn()
+                    conn.Dispose()
+                    adaptor.Dispose()
+                End Try
+                If Not retObj.Success Then Return retObj
+            End If
+
+            If retObj.IsMaxRows Then APSV.HandleDALIsMaxRows?.Invoke(retObj)
+
+            Return retObj
+
+        Finally
+            APSV.HideDALHourGlass?.Invoke
+        End Try
+    End Function
+
+End Class
+End Namespace
