@@ -1,117 +1,16 @@
-' Tests of the data layer (002) against the program's own database: database/setup.sh builds it in a
-' throwaway PostgreSQL on a free loopback port, the SQL Server stand-in (stubs/SqlServer) is started in
-' front of it, and AppDBService talks to the stand-in through Microsoft.Data.SqlClient.
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
+' Tests of the data layer (002) against the program's own database (DatabaseFixture): AppDBService and
+' its Silos talk to the SQL Server stand-in through Microsoft.Data.SqlClient.
 Imports GALROREN.Common.DAL
 Imports GALROREN.Common.DAL.Framework
 Imports GALROREN.Common.Helpers
 Imports Xunit
 
-''' <summary>The program's database (database/setup.sh) behind the SQL Server stand-in.</summary>
-Public Class DalDatabaseFixture
-  Implements IDisposable
-
-  Public Const Database As String = "GALROREN_THN"
-  Public Const UserName As String = "galroren_dal"
-  Public Const Password As String = "Dal#Test-2024"
-
-  Private ReadOnly _dir As String
-  Private ReadOnly _setup As String
-  Private _standIn As Process
-  Public ReadOnly Property Port As Integer
-
-  Public Sub New()
-    _dir = Path.Combine(Path.GetTempPath(), "daltest-" & Guid.NewGuid().ToString("N"))
-    Directory.CreateDirectory(_dir)
-    Dim root = RepoRoot()
-    _setup = Path.Combine(root, "database", "setup.sh")
-    Dim pgPort = FreePort()
-    Run("bash", $"""{_setup}"" --datadir ""{Path.Combine(_dir, "pgdata")}"" --port {pgPort} --user dal --password ""{Password}""")
-
-    Port = FreePort()
-    _standIn = Process.Start(New ProcessStartInfo("mono", $"""{FindStandIn(root)}"" --port {Port} --pg-host 127.0.0.1 --pg-port {pgPort}") With {
-      .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-    _standIn.BeginOutputReadLine()
-    _standIn.BeginErrorReadLine()
-    WaitForPort(Port)
-  End Sub
-
-  ''' <summary>A new data layer on the test database, set as the application's APSV.DataLayer.</summary>
-  Public Function NewDataLayer() As AppDBService
-    Dim credentials As New AppDBCredentials With {.Server = $"127.0.0.1,{Port}", .Database = Database, .UserName = UserName, .Password = Password, .APPNAMESPACE = "GALROREN"}
-    Dim dal As New AppDBService(credentials)
-    APSV.DataLayer = dal
-    Return dal
-  End Function
-
-  Private Shared Function RepoRoot() As String
-    Dim fromEnv = Environment.GetEnvironmentVariable("GALROREN_ROOT")
-    If Not String.IsNullOrEmpty(fromEnv) Then Return fromEnv
-    Dim dir = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-    While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir.FullName, "database", "setup.sh"))
-      dir = dir.Parent
-    End While
-    If dir Is Nothing Then Throw New DirectoryNotFoundException("database/setup.sh not found above the test assembly")
-    Return dir.FullName
-  End Function
-
-  Private Shared Function FindStandIn(root As String) As String
-    Dim fromEnv = Environment.GetEnvironmentVariable("SQLSTANDIN_EXE")
-    If Not String.IsNullOrEmpty(fromEnv) Then Return fromEnv
-    Dim found = Directory.GetFiles(Path.Combine(root, "stubs", "SqlServer", "bin"), "SqlServer.exe", SearchOption.AllDirectories).OrderByDescending(Function(f) File.GetLastWriteTimeUtc(f)).FirstOrDefault()
-    If found Is Nothing Then Throw New FileNotFoundException("stubs/SqlServer/bin/.../SqlServer.exe not found: build stubs/SqlServer/SqlServer.vbproj")
-    Return found
-  End Function
-
-  Private Shared Function FreePort() As Integer
-    Dim l As New TcpListener(IPAddress.Loopback, 0)
-    l.Start()
-    Dim p = CType(l.LocalEndpoint, IPEndPoint).Port
-    l.Stop()
-    Return p
-  End Function
-
-  Private Shared Sub WaitForPort(port As Integer)
-    For i = 1 To 200
-      Try
-        Using c As New TcpClient()
-          c.Connect(IPAddress.Loopback, port)
-          Return
-        End Using
-      Catch ex As SocketException
-        Threading.Thread.Sleep(100)
-      End Try
-    Next
-    Throw New TimeoutException($"nothing listens on port {port}")
-  End Sub
-
-  Private Shared Sub Run(exe As String, args As String)
-    Dim p = Process.Start(New ProcessStartInfo(exe, args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-    Dim output = p.StandardOutput.ReadToEndAsync()
-    Dim errors = p.StandardError.ReadToEnd()
-    p.WaitForExit()
-    If p.ExitCode <> 0 Then Throw New Exception($"{exe} {args} failed ({p.ExitCode}): {output.Result}{errors}")
-  End Sub
-
-  Public Sub Dispose() Implements IDisposable.Dispose
-    Try
-      If _standIn IsNot Nothing AndAlso Not _standIn.HasExited Then _standIn.Kill()
-      Run("bash", $"""{_setup}"" --datadir ""{Path.Combine(_dir, "pgdata")}"" --stop")
-      Directory.Delete(_dir, True)
-    Catch
-    End Try
-  End Sub
-
-End Class
-
+<Collection("database")>
 Public Class DALTests
-  Implements IClassFixture(Of DalDatabaseFixture)
 
-  Private ReadOnly _db As DalDatabaseFixture
+  Private ReadOnly _db As DatabaseFixture
 
-  Public Sub New(db As DalDatabaseFixture)
+  Public Sub New(db As DatabaseFixture)
     _db = db
   End Sub
 
@@ -120,7 +19,7 @@ Public Class DALTests
   Public Sub OpenConnLoadsTheConfigurationOfTheDatabase()
     Dim dal = _db.NewDataLayer()
 
-    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DalDatabaseFixture.Database, DalDatabaseFixture.UserName, DalDatabaseFixture.Password), dal.DBConnection.ConnectionError)
+    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
 
     Dim config = dal.Config.Get(Nothing)
     Assert.True(config.Success, config.ExtendedErrorMessage)
@@ -132,7 +31,7 @@ Public Class DALTests
   <Fact>
   Public Sub ConfigIsServedFromTheCacheUntilExpired()
     Dim dal = _db.NewDataLayer()
-    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DalDatabaseFixture.Database, DalDatabaseFixture.UserName, DalDatabaseFixture.Password), dal.DBConnection.ConnectionError)
+    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
 
     Dim first = dal.Config.Get(Nothing)
     Dim second = dal.Config.Get(Nothing)
@@ -150,8 +49,23 @@ Public Class DALTests
   Public Sub OpenConnWithAWrongPasswordFailsWithAReason()
     Dim dal = _db.NewDataLayer()
 
-    Assert.False(dal.OpenConn($"127.0.0.1,{_db.Port}", DalDatabaseFixture.Database, DalDatabaseFixture.UserName, "not-the-password"))
+    Assert.False(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, "not-the-password"))
     Assert.False(String.IsNullOrEmpty(dal.DBConnection.ConnectionError))
+  End Sub
+
+  ''' <summary>A Silo's Save returns the new id through its InputOutput parameter; its Get reads the row back.</summary>
+  <Fact>
+  Public Sub EventLogSaveReturnsTheNewIdAndGetReadsItBack()
+    Dim dal = _db.NewDataLayer()
+    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
+
+    Dim saved = dal.EventLog.Save(Nothing, "Test event", Nothing, Nothing, Nothing, Nothing, DatabaseFixture.User, Nothing)
+    Assert.True(saved.Success, saved.ExtendedErrorMessage)
+    Dim id = CInt(saved.ReturnValue)
+
+    Dim read = dal.EventLog.Get(id)
+    Assert.True(read.Success AndAlso read.IsSingleRow, read.ExtendedErrorMessage)
+    Assert.Equal("Test event", read.Data.Rows(0).Field(Of String)(Silos.EventLog.Fields.EVENTNAME))
   End Sub
 
 End Class
