@@ -1,0 +1,14656 @@
+-- One function per stored procedure the screens and jobs call through their Silos (issue 8, beyond the
+-- start), under the procedure's own name, in its plainest working form, written from what the Silo sends
+-- (parameters, named as sent, all DEFAULT NULL) and reads (its Fields, in that order):
+--   Get     the entity's rows, filtered by each parameter that names one of its columns (NULL = no filter;
+--           a Bit parameter filters only when true; <Column>From/<Column>To give a date range); names
+--           of related rows joined by their ID; what the tables do not hold comes back NULL (false, 0).
+--   Save    insert when the entity's ID is NULL/0, else update the columns sent; the ID comes back
+--           through the InputOutput parameter. A Save_X without the ID inserts a row.
+--   Delete  delete the entity's row by its ID (or the rows matching every parameter given).
+--   Process set the columns sent on the entity's row (by its ID) and record the run in dbo.ProcessLog;
+--           a Process whose Silo reads rows returns them as a Get does.
+-- Generated from 002 Silos/*/*.vb (parameters of ParameterHelper.CreateParameter with their SqlDbType and
+-- direction, result columns of the Silo's Fields). Procedures already in 100_system.sql/110_permissions.sql
+-- are not repeated, nor the other usp_Permissions_* ones (logins, roles, passwords: 110_permissions.sql's
+-- area), nor those written by hand in 22x_*.sql files.
+
+-- ----------------------------------------------------------------------------------------------------
+-- Address
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Address
+CREATE TYPE dbo."usp_getaddress_row" AS ("address1" text, "address2" text, "address3" text, "addressid" integer, "county" text, "postcode" text, "postcodeurl" text, "shortaddress" text, "town" text);
+CREATE FUNCTION dbo."usp_getaddress"("addressid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getaddress_row" LANGUAGE sql STABLE AS $$
+    SELECT t."address1",
+           t."address2",
+           t."address3",
+           t."addressid",
+           t."county",
+           t."postcode",
+           t."postcodeurl",
+           t."shortaddress",
+           t."town"
+    FROM dbo."address" t
+    WHERE ($1 IS NULL OR t."addressid" = $1)
+    ORDER BY t."addressid"
+$$;
+
+-- Silos/Address
+CREATE FUNCTION dbo."usp_saveaddress"("address1" text DEFAULT NULL, "address2" text DEFAULT NULL, "address3" text DEFAULT NULL, INOUT "addressid" integer DEFAULT NULL, "county" text DEFAULT NULL, "postcode" text DEFAULT NULL, "town" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $4 IS NULL OR $4 = 0 THEN
+        INSERT INTO dbo."address" AS t ("address1", "address2", "address3", "county", "postcode", "town") VALUES ($1, $2, $3, $5, $6, $7) RETURNING t."addressid" INTO "usp_saveaddress"."addressid";
+    ELSE
+        UPDATE dbo."address" AS t SET "address1" = $1, "address2" = $2, "address3" = $3, "county" = $5, "postcode" = $6, "town" = $7 WHERE t."addressid" = $4;
+    END IF;
+END $$;
+
+-- Silos/Address
+CREATE FUNCTION dbo."usp_deleteaddress"("addressid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."address" t WHERE t."addressid" = $1;
+END $$;
+
+-- Silos/Address_ByDispatchOrderID
+CREATE TYPE dbo."usp_getaddress_bydispatchorderid_row" AS ("addressid" integer, "clientid" integer, "dispatchorderid" integer, "shortaddresstext" text);
+CREATE FUNCTION dbo."usp_getaddress_bydispatchorderid"("clientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getaddress_bydispatchorderid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addressid",
+           t."clientid",
+           t."dispatchorderid",
+           t."shortaddresstext"
+    FROM dbo."address" t
+    ORDER BY t."addressid"
+$$;
+
+-- Silos/Address_BySalesOrderID
+CREATE TYPE dbo."usp_getaddress_bysalesorderid_row" AS ("addressid" integer, "clientid" integer, "salesorderid" integer, "shortaddresstext" text);
+CREATE FUNCTION dbo."usp_getaddress_bysalesorderid"("clientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getaddress_bysalesorderid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addressid",
+           t."clientid",
+           t."salesorderid",
+           t."shortaddresstext"
+    FROM dbo."address" t
+    ORDER BY t."addressid"
+$$;
+
+-- Silos/Address_Copy
+CREATE FUNCTION dbo."usp_processaddress_copy"("addressid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAddress_Copy', "usp_processaddress_copy"."addressid", '@AddressID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/Address_DeleteOrphans
+CREATE FUNCTION dbo."usp_processaddress_deleteorphans"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    NULL;  -- nothing the tables hold matches its parameters
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAddress_DeleteOrphans', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ApprovalMethod
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ApprovalMethod
+CREATE TYPE dbo."usp_getapprovalmethod_row" AS ("approvalmethodid" integer, "approvalmethodname" text, "isemail" boolean, "isnotweb" boolean);
+CREATE FUNCTION dbo."usp_getapprovalmethod"("isnotweb" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getapprovalmethod_row" LANGUAGE sql STABLE AS $$
+    SELECT t."approvalmethodid",
+           t."approvalmethodname",
+           t."isemail",
+           t."isnotweb"
+    FROM dbo."approvalmethod" t
+    ORDER BY t."approvalmethodid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Asset
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Asset
+CREATE TYPE dbo."usp_getasset_row" AS ("assetid" integer, "consignmentclientname" text, "ownerclientname" text, "salesorderlineid" integer, "salesorderid" integer, "assetmodelname" text, "assettypename" text, "assetstatusid" integer, "servicecontractfullname" text, "provisionalstatusid" integer, "consignmentclientid" integer, "modelgroupname" text, "locationid" integer, "workflowtypename" text, "criticalfailurecategoryname" text, "workflowtypetrafficlightid" integer, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getasset"("assetid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderlineid",
+           t."salesorderid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."assetstatusid",
+           t."servicecontractfullname",
+           t."provisionalstatusid",
+           t."consignmentclientid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."locationid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."workflowtypetrafficlightid",
+           t."isgasregulator"
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset
+CREATE FUNCTION dbo."usp_saveasset"(INOUT "assetid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "moduleserialno" text DEFAULT NULL, "manufacturerserialno" text DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."asset" AS t ("assetmodelid", "manufactureyear", "moduleserialno", "manufacturerserialno", "manufacturerid", "badgeclientid", "labelclientid") VALUES ($2, $3, $4, $5, $6, $7, $8) RETURNING t."assetid" INTO "usp_saveasset"."assetid";
+    ELSE
+        UPDATE dbo."asset" AS t SET "assetmodelid" = $2, "manufactureyear" = $3, "moduleserialno" = $4, "manufacturerserialno" = $5, "manufacturerid" = $6, "badgeclientid" = $7, "labelclientid" = $8 WHERE t."assetid" = $1;
+    END IF;
+END $$;
+
+-- Silos/Asset
+CREATE FUNCTION dbo."usp_deleteasset"("assetid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."asset" t WHERE t."assetid" = $1;
+END $$;
+
+-- Silos/Asset_AssetSerialNoSearch
+CREATE TYPE dbo."usp_getasset_assetserialnosearch_row" AS ("assetserialno" text);
+CREATE FUNCTION dbo."usp_getasset_assetserialnosearch"("assetserialno" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_assetserialnosearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno"
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_ChangeFailureCategory
+CREATE FUNCTION dbo."usp_processasset_changefailurecategory"("assetserialno" text DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "newfailurecategoryid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_ChangeFailureCategory', NULL, '@AssetSerialNo=' || coalesce($1::text, 'NULL') || ', ' || '@FailureCategoryID=' || coalesce($2::text, 'NULL') || ', ' || '@NewFailureCategoryID=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- Silos/Asset_Destroy
+CREATE FUNCTION dbo."usp_processasset_destroy"("assetserialno" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "destructiondate" date DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_Destroy', NULL, '@AssetSerialNo=' || coalesce($1::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($2::text, 'NULL') || ', ' || '@DestructionDate=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- Silos/Asset_DestroyAll
+CREATE FUNCTION dbo."usp_processasset_destroyall"("consignmentclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_DestroyAll', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/Asset_DispatchOrderProcessing
+CREATE TYPE dbo."usp_getasset_dispatchorderprocessing_row" AS ("assetid" integer, "assetmodelname" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "criticalfailurecategoryname" text, "dispatchorderid" integer, "dispatchordernotext" text, "hascheckinphoto" boolean, "isassetdispatchorderavailabletoprocess" boolean, "modelgroupname" text, "ownerclientname" text, "salesorderlineid" integer, "servicecontractfullname" text, "stockcagestocklocationid" integer, "trafficlightid" integer, "workflowtypename" text, "parentstocklocationfullname" text, "workflowtypetrafficlightid" integer, "isdispatchlayer" boolean, "stocklocationfullname" text, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getasset_dispatchorderprocessing"("assetid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_dispatchorderprocessing_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."dispatchorderid",
+           t."dispatchordernotext",
+           t."hascheckinphoto",
+           t."isassetdispatchorderavailabletoprocess",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderlineid",
+           t."servicecontractfullname",
+           t."stockcagestocklocationid",
+           t."trafficlightid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."parentstocklocationfullname",
+           t."workflowtypetrafficlightid",
+           t."isdispatchlayer",
+           t."stocklocationfullname",
+           t."isgasregulator"
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_DispatchPalletList
+CREATE TYPE dbo."usp_getasset_dispatchpalletlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "dispatchlayerstocklocationid" integer, "dispatchpalletstocklocationid" integer, "modelgroupname" text, "ownerclientname" text, "salesorderno" integer, "servicecontractname" text, "dispatchapprovedstatusname" text, "criticalfailurecategoryname" text, "dispatchlayerstocklocationno" text, "dispatchorderno" integer, "trafficlightid" integer, "assetstatusname" text, "returnreasonname" text);
+CREATE FUNCTION dbo."usp_getasset_dispatchpalletlist"("dispatchlayerstocklocationid" integer DEFAULT NULL, "dispatchpalletstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_dispatchpalletlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."dispatchlayerstocklocationid",
+           t."dispatchpalletstocklocationid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."dispatchapprovedstatusname",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."dispatchlayerstocklocationno",
+           t."dispatchorderno",
+           t."trafficlightid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
+    FROM dbo."asset" t
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_Editor
+CREATE TYPE dbo."usp_getasset_editor_row" AS ("assetfullname" text, "assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assetstoragecount" integer, "badgeclientid" integer, "compositedeliverydate" date, "consignmentclientname" text, "labelclientid" integer, "locationname" text, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "salesorderlinecount" integer, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "stockcagestocklocationid" integer, "assetmatchtypetrafficlightid" integer, "movementcount" integer, "isdestructionapproved" boolean, "servicecontractid" integer, "handlingunitstocklocationid" integer, "handlingunitstocklocationname" text, "isinhandlingunit" boolean, "stocklocationstocklocationname" text, "isdestroyed" boolean, "isdestructionlocked" boolean, "ownerclientname" text, "assettypename" text, "assettypeid" integer, "hasmoduleserialno" boolean, "dispatchpalletstocklocationid" integer, "conveyorstocklocationname" text, "dispatchlayerstocklocationfullname" text, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text, "isallinstock" boolean, "trafficlightid" integer, "hasdispatchedsalesorderline" boolean, "modelgroupname" text, "suggestedownerclientname" text, "workflowtypename" text, "workflowtypetrafficlightid" integer, "isconveyor" boolean, "isnotconveyor" boolean);
+CREATE FUNCTION dbo."usp_getasset_editor"("assetid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_editor_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetfullname",
+           t."assetid",
+           t."assetmatchtypename",
+           t."assetmodelid",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT count(*)::int FROM dbo."assetstorage" x WHERE x."assetid" = t."assetid"),
+           t."badgeclientid",
+           t."compositedeliverydate",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."labelclientid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."manufacturerid",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."assetid" = t."assetid"),
+           t."salesorderlineid",
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."stockcagestocklocationid",
+           t."assetmatchtypetrafficlightid",
+           (SELECT count(*)::int FROM dbo."movement" x WHERE x."assetid" = t."assetid"),
+           t."isdestructionapproved",
+           t."servicecontractid",
+           t."handlingunitstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
+           t."isinhandlingunit",
+           t."stocklocationstocklocationname",
+           t."isdestroyed",
+           t."isdestructionlocked",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."assettypeid",
+           t."hasmoduleserialno",
+           t."dispatchpalletstocklocationid",
+           t."conveyorstocklocationname",
+           t."dispatchlayerstocklocationfullname",
+           t."stocklayerstocklocationfullname",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."isallinstock",
+           t."trafficlightid",
+           t."hasdispatchedsalesorderline",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."suggestedownerclientname",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."workflowtypetrafficlightid",
+           t."isconveyor",
+           t."isnotconveyor"
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_Export
+CREATE TYPE dbo."usp_getasset_export_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientid" integer, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "criticalfailserviceitemnotes" text, "filterassetstatusid" integer, "filterservicetypeid" integer, "isinstorage" boolean, "isnotinstorage" boolean, "labelclientid" integer, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "salesorderid" integer, "salesorderlinecount" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "servicetypename" text, "weighbridgeticketname" text, "lastprocesseduserinitials" text, "lastprocesseddate" date, "hasnomanufactureyear" boolean, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "instockhandlingunitstocklocationname" text, "instockstocklocationstocklocationid" integer, "instockstocklocationstocklocationname" text, "locationid" integer, "locationname" text, "filterassetmatchtypeid" integer, "instockstocklocationname" text, "instockstocklocationno" integer, "compositeownerclientid" integer, "compositeownerclientname" text, "modelgroupname" text, "returnreasonname" text, "returnreasonid" integer, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text);
+CREATE FUNCTION dbo."usp_getasset_export"("deliveryfromdate" date DEFAULT NULL, "deliverytodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "filterservicetypeid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "hasnomanufactureyear" boolean DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "instockhandlingunitstocklocationname" text DEFAULT NULL, "instockstocklocationstocklocationid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "instockstocklocationname" text DEFAULT NULL, "instockstocklocationno" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_export_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmatchtypename",
+           t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."badgeclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
+           t."compositedeliverydate",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."criticalfailserviceitemnotes",
+           t."filterassetstatusid",
+           t."filterservicetypeid",
+           t."isinstorage",
+           t."isnotinstorage",
+           t."labelclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
+           t."manufacturerid",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           t."salesorderid",
+           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."assetid" = t."assetid"),
+           t."salesorderno",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."servicetypename",
+           t."weighbridgeticketname",
+           t."lastprocesseduserinitials",
+           t."lastprocesseddate",
+           t."hasnomanufactureyear",
+           t."criticalfailurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."instockhandlingunitstocklocationname",
+           t."instockstocklocationstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstocklocationstocklocationid"),
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."filterassetmatchtypeid",
+           t."instockstocklocationname",
+           t."instockstocklocationno",
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."returnreasonid",
+           t."modelgroupid",
+           t."workflowtypeid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid")
+    FROM dbo."asset" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR upper(t."assetserialno") = upper($4))
+      AND ($5 IS NULL OR t."assettypeid" = $5)
+      AND ($6 IS NULL OR t."badgeclientid" = $6)
+      AND ($7 IS NULL OR t."consignmentclientid" = $7)
+      AND ($12 IS NULL OR t."labelclientid" = $12)
+      AND ($13 IS NULL OR t."manufacturerid" = $13)
+      AND ($14 IS NULL OR t."manufactureyear" = $14)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_FindAndReplace
+CREATE FUNCTION dbo."usp_processasset_findandreplace"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "newassetmodelid" integer DEFAULT NULL, "newassettypeid" integer DEFAULT NULL, "newbadgeclientid" integer DEFAULT NULL, "newmanufacturerid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_FindAndReplace', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@BadgeClientID=' || coalesce($3::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($4::text, 'NULL') || ', ' || '@NewAssetModelID=' || coalesce($5::text, 'NULL') || ', ' || '@NewAssetTypeID=' || coalesce($6::text, 'NULL') || ', ' || '@NewBadgeClientID=' || coalesce($7::text, 'NULL') || ', ' || '@NewManufacturerID=' || coalesce($8::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($9::text, 'NULL'));
+END $$;
+
+-- Silos/Asset_List
+CREATE TYPE dbo."usp_getasset_list_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assettypeid" integer, "assettypename" text, "locationid" integer, "manufactureyear" integer, "moduleserialno" text, "assetmatchtypename" text, "assetstatusname" text, "compositedeliverydate" date, "servicecontractname" text, "manufacturerserialno" text, "consignmentclientname" text, "filterassetstatusid" integer, "salesorderno" integer, "trafficlightid" integer, "assetmodelname" text, "manufacturerid" integer, "manufacturername" text, "salesorderlinecount" integer, "badgeclientid" integer, "badgeclientname" text, "labelclientid" integer, "labelclientname" text, "weighbridgeticketname" text, "criticalfailserviceitemshortnotes" text, "isinstorage" boolean, "isnotinstorage" boolean, "salesorderid" integer, "consignmentclientid" integer, "servicecontractid" integer, "lastprocessedtext" text, "filterservicetypeid" integer, "hasnomanufactureyear" boolean, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "instockhandlingunitstocklocationname" text, "instockstockcagestocklocationid" integer, "instockstocklocationstocklocationid" integer, "instockstocklocationstocklocationname" text, "locationname" text, "filterassetmatchtypeid" integer, "modelgroupname" text, "instockdispatchpalletstocklocationid" integer, "isdispatchlayer" boolean, "isinstockanddispatchlayerorstocklayer" boolean, "isstocklayer" boolean, "instockstocklocationname" text, "instockstocklocationno" integer, "compositeownerclientid" integer, "compositeownerclientname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text);
+CREATE FUNCTION dbo."usp_getasset_list"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "deliveryfromdate" date DEFAULT NULL, "deliverytodate" date DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "filterservicetypeid" integer DEFAULT NULL, "hasnomanufactureyear" boolean DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "instockhandlingunitstocklocationname" text DEFAULT NULL, "instockstocklocationstocklocationid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "instockstocklocationname" text DEFAULT NULL, "instockstocklocationno" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           t."assetserialno",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."locationid",
+           t."manufactureyear",
+           t."moduleserialno",
+           t."assetmatchtypename",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."compositedeliverydate",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."manufacturerserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."filterassetstatusid",
+           t."salesorderno",
+           t."trafficlightid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."manufacturerid",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."assetid" = t."assetid"),
+           t."badgeclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
+           t."labelclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
+           t."weighbridgeticketname",
+           t."criticalfailserviceitemshortnotes",
+           t."isinstorage",
+           t."isnotinstorage",
+           t."salesorderid",
+           t."consignmentclientid",
+           t."servicecontractid",
+           t."lastprocessedtext",
+           t."filterservicetypeid",
+           t."hasnomanufactureyear",
+           t."criticalfailurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."instockhandlingunitstocklocationname",
+           t."instockstockcagestocklocationid",
+           t."instockstocklocationstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstocklocationstocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."filterassetmatchtypeid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."instockdispatchpalletstocklocationid",
+           t."isdispatchlayer",
+           t."isinstockanddispatchlayerorstocklayer",
+           t."isstocklayer",
+           t."instockstocklocationname",
+           t."instockstocklocationno",
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."modelgroupid",
+           t."workflowtypeid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid")
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assettypeid" = $3)
+      AND ($5 IS NULL OR t."manufactureyear" = $5)
+      AND ($9 IS NULL OR t."manufacturerid" = $9)
+      AND ($10 IS NULL OR t."badgeclientid" = $10)
+      AND ($11 IS NULL OR t."labelclientid" = $11)
+      AND ($15 IS NULL OR t."consignmentclientid" = $15)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_MergeDuplicate
+CREATE FUNCTION dbo."usp_processasset_mergeduplicate"(INOUT "assetid" integer DEFAULT NULL, "newassetid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."asset" AS t ("newassetid") VALUES ($2) RETURNING t."assetid" INTO "usp_processasset_mergeduplicate"."assetid";
+    ELSE
+        UPDATE dbo."asset" AS t SET "newassetid" = coalesce($2, t."newassetid") WHERE t."assetid" = $1;
+    END IF;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_MergeDuplicate', "usp_processasset_mergeduplicate"."assetid", '@AssetID=' || coalesce($1::text, 'NULL') || ', ' || '@NewAssetID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/Asset_MergeDuplicateAll
+CREATE FUNCTION dbo."usp_processasset_mergeduplicateall"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_MergeDuplicateAll', NULL, NULL);
+END $$;
+
+-- Silos/Asset_MissingStockLocationID
+CREATE TYPE dbo."usp_getasset_missingstocklocationid_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "ownerclientid" integer, "ownerclientname" text, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "manufacturername" text, "assetmodelname" text, "weighbridgeticketname" text, "assetmatchtypename" text, "compositedeliverydate" date, "badgeclientname" text, "labelclientname" text, "lastprocessedbyuid" integer, "lastprocessedtext" text, "lastprocesseduserinitials" text, "lastprocesseddatetime" timestamp, "modelgroupname" text, "locationid" integer, "locationname" text, "modelgroupid" integer, "servicecontractid" integer, "filterassetstatusid" integer, "returnreasonid" integer, "returnreasonname" text, "workflowtypeid" integer, "workflowtypename" text);
+CREATE FUNCTION dbo."usp_getasset_missingstocklocationid"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "lastprocessedbyuid" integer DEFAULT NULL, "lastprocesseddatefrom" date DEFAULT NULL, "lastprocesseddateto" date DEFAULT NULL, "locationid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_missingstocklocationid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."ownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderlineid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."trafficlightid",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."weighbridgeticketname",
+           t."assetmatchtypename",
+           t."compositedeliverydate",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
+           t."lastprocessedbyuid",
+           t."lastprocessedtext",
+           t."lastprocesseduserinitials",
+           t."lastprocesseddatetime",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."modelgroupid",
+           t."servicecontractid",
+           t."filterassetstatusid",
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."workflowtypeid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid")
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assettypeid" = $3)
+      AND ($4 IS NULL OR t."consignmentclientid" = $4)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_OverviewList
+CREATE TYPE dbo."usp_getasset_overviewlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "locationid" integer, "servicecontractname" text, "trafficlightid" integer, "manufactureyear" integer, "criticalfailurecategoryname" text, "instockstockcagestocklocationname" text, "instockstocklayerstocklocationfullname" text, "instockstocklayerstocklocationname" text, "modelgroupname" text, "compositeownerclientname" text);
+CREATE FUNCTION dbo."usp_getasset_overviewlist"("locationid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "instockstockcagestocklocationname" text DEFAULT NULL, "instockstocklayerstocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_overviewlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."locationid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."trafficlightid",
+           t."manufactureyear",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstockcagestocklocationid"),
+           t."instockstocklayerstocklocationfullname",
+           t."instockstocklayerstocklocationname",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
+    FROM dbo."asset" t
+    WHERE ($2 IS NULL OR t."manufactureyear" = $2)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_Query
+CREATE TYPE dbo."usp_getasset_query_row" AS ("assetid" integer, "assetmatchtypename" text, "assetserialno" text, "assetstatusname" text, "consignmentclientname" text, "salesorderno" integer, "salesorderlineid" integer, "dispatchorderno" integer, "locationname" text, "servicecontractfullname" text, "isinstock" boolean, "instockhandlingunitstocklocationname" text, "instockstocklocationfullname" text, "instockstocklocationstocklocationname" text, "assetmatchtypetrafficlightid" integer, "trafficlightid" integer, "compositeownerclientname" text, "isconveyor" boolean, "isnotconveyor" boolean, "modelgroupname" text, "returnreasonname" text);
+CREATE FUNCTION dbo."usp_getasset_query"("assetid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_query_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmatchtypename",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."salesorderno",
+           t."salesorderlineid",
+           t."dispatchorderno",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."servicecontractfullname",
+           t."isinstock",
+           t."instockhandlingunitstocklocationname",
+           t."instockstocklocationfullname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstocklocationstocklocationid"),
+           t."assetmatchtypetrafficlightid",
+           t."trafficlightid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."isconveyor",
+           t."isnotconveyor",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_Refresh
+CREATE FUNCTION dbo."usp_processasset_refresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_Refresh', NULL, NULL);
+END $$;
+
+-- Silos/Asset_Search
+CREATE TYPE dbo."usp_getasset_search_row" AS ("assetid" integer, "assettypename" text, "assetfullname" text, "assetserialno" text, "trafficlightid" integer, "ownerclientname" text, "assetmodelname" text, "manufacturername" text, "badgeclientname" text, "assetstatusname" text, "locationid" integer, "isinstock" boolean, "salesorderlineid" integer, "simimeino" text, "simrecoveredynanswerid" integer, "stockcagestocklocationname" text, "issimrecoveryatdestruction" boolean);
+CREATE FUNCTION dbo."usp_getasset_search"("dbsearchtext" text DEFAULT NULL, "assetid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_search_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."assetfullname",
+           t."assetserialno",
+           t."trafficlightid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."locationid",
+           t."isinstock",
+           t."salesorderlineid",
+           t."simimeino",
+           t."simrecoveredynanswerid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
+           t."issimrecoveryatdestruction"
+    FROM dbo."asset" t
+    WHERE ($2 IS NULL OR t."assetid" = $2)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_SimpleSearch
+CREATE TYPE dbo."usp_getasset_simplesearch_row" AS ("assetid" integer, "ischeckinphotoreq" boolean, "isinstock" boolean, "salesorderlineid" integer, "hascheckinphoto" boolean, "isdestroyed" boolean, "issimrecoveryatdestruction" boolean, "locationid" integer, "isconveyor" boolean, "isconveyorormoreworkreq" boolean);
+CREATE FUNCTION dbo."usp_getasset_simplesearch"("dbsearchtext" text DEFAULT NULL, "isinstock" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_simplesearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."ischeckinphotoreq",
+           t."isinstock",
+           t."salesorderlineid",
+           t."hascheckinphoto",
+           t."isdestroyed",
+           t."issimrecoveryatdestruction",
+           t."locationid",
+           t."isconveyor",
+           t."isconveyorormoreworkreq"
+    FROM dbo."asset" t
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_StockCageList
+CREATE TYPE dbo."usp_getasset_stockcagelist_row" AS ("assetmatchtypename" text, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "criticalfailserviceitemshortnotes" text, "manufacturername" text, "salesorderno" integer, "servicecontractname" text, "stocklayerstocklocationid" integer, "stocklayerstocklocationname" text, "assetid" integer, "stockcagestocklocationid" integer, "consignmentclientname" text, "trafficlightid" integer, "dispatchorderno" integer, "modelgroupname" text, "criticalfailurecategoryname" text, "compositeownerclientname" text);
+CREATE FUNCTION dbo."usp_getasset_stockcagelist"("stocklayerstocklocationid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_stockcagelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmatchtypename",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."criticalfailserviceitemshortnotes",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."stocklayerstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklayerstocklocationid"),
+           t."assetid",
+           t."stockcagestocklocationid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."trafficlightid",
+           t."dispatchorderno",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
+    FROM dbo."asset" t
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_StockTakeSearch
+CREATE TYPE dbo."usp_getasset_stocktakesearch_row" AS ("assetid" integer, "assetmodelid" integer, "assetstatusname" text, "assettypeid" integer, "badgeclientid" integer, "consignmentclientname" text, "hascheckinphoto" boolean, "hasmoduleserialno" boolean, "isassetmodelreq" boolean, "isbadgeclientreq" boolean, "iscompositemoduleserialnoreq" boolean, "islabelclientreq" boolean, "ismanufacturerserialnoreq" boolean, "ismoduleserialnoreq" boolean, "labelclientid" integer, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "servicecontractname" text, "stocklocationfullname" text, "stocktakeitemstatusid" integer, "stocktakestocklocationid" integer, "assetstatusid" integer, "criticalfailurecategoryname" text, "servicecontractid" integer, "parentstocklocationfullname" text, "assettypename" text, "isallfoundinassetaudit" boolean, "modelgroupname" text, "consignmentclientid" integer, "isforeignasset" boolean, "compositeownerclientname" text, "locationid" integer, "workflowtypename" text, "workflowtypetrafficlightid" integer, "dispatchorderavailabletoprocessbyuid" integer, "dispatchorderid" integer, "dispatchorderno" integer, "isallinvalidasset" boolean, "isdispatchlayer" boolean, "isinternalstockcagereq" boolean, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getasset_stocktakesearch"("stocktakestocklocationid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_stocktakesearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."badgeclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."hascheckinphoto",
+           t."hasmoduleserialno",
+           t."isassetmodelreq",
+           t."isbadgeclientreq",
+           t."iscompositemoduleserialnoreq",
+           t."islabelclientreq",
+           t."ismanufacturerserialnoreq",
+           t."ismoduleserialnoreq",
+           t."labelclientid",
+           t."manufacturerid",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."stocklocationfullname",
+           t."stocktakeitemstatusid",
+           t."stocktakestocklocationid",
+           t."assetstatusid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."servicecontractid",
+           t."parentstocklocationfullname",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."isallfoundinassetaudit",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."consignmentclientid",
+           t."isforeignasset",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."locationid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."workflowtypetrafficlightid",
+           t."dispatchorderavailabletoprocessbyuid",
+           t."dispatchorderid",
+           t."dispatchorderno",
+           t."isallinvalidasset",
+           t."isdispatchlayer",
+           t."isinternalstockcagereq",
+           t."isgasregulator"
+    FROM dbo."asset" t
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_StocktakeSimpleSearch
+CREATE TYPE dbo."usp_getasset_stocktakesimplesearch_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "manufacturername" text, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getasset_stocktakesimplesearch"("dbsearchtext" text DEFAULT NULL, "assetid" integer DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_stocktakesimplesearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
+           t."stocktakestocklocationid",
+           t."trafficlightid"
+    FROM dbo."asset" t
+    WHERE ($2 IS NULL OR t."assetid" = $2)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_UpdateAssetType
+CREATE FUNCTION dbo."usp_processasset_updateassettype"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_UpdateAssetType', NULL, NULL);
+END $$;
+
+-- Silos/Asset_Web
+CREATE TYPE dbo."usp_getasset_web_row" AS ("assetfullname" text, "assetid" integer, "assetmatchtypename" text, "assetmatchtypetrafficlightid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "servicecontractname" text, "ownerclientname" text, "salesorderno" integer, "webuid" integer, "issalesorderlinevisible" boolean, "dispatchorderno" integer, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getasset_web"("assetid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_web_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetfullname",
+           t."assetid",
+           t."assetmatchtypename",
+           t."assetmatchtypetrafficlightid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderno",
+           t."webuid",
+           t."issalesorderlinevisible",
+           t."dispatchorderno",
+           t."trafficlightid"
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+    ORDER BY t."assetid"
+$$;
+
+-- Silos/Asset_WebList
+CREATE TYPE dbo."usp_getasset_weblist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "ownerclientname" text, "webuid" integer);
+CREATE FUNCTION dbo."usp_getasset_weblist"("assetserialno" text DEFAULT NULL, "webuid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_weblist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."webuid"
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+    ORDER BY t."assetid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetCheckIn
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetCheckIn
+CREATE TYPE dbo."usp_getassetcheckin_row" AS ("assetcheckinid" integer, "errormessage" text, "laneno" text, "warningmessage" text);
+CREATE FUNCTION dbo."usp_getassetcheckin"("assetcheckinid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetcheckin_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcheckinid",
+           t."errormessage",
+           t."laneno",
+           t."warningmessage"
+    FROM dbo."assetcheckin" t
+    WHERE ($1 IS NULL OR t."assetcheckinid" = $1)
+    ORDER BY t."assetcheckinid"
+$$;
+
+-- Silos/AssetCheckIn
+CREATE FUNCTION dbo."usp_saveassetcheckin"(INOUT "assetcheckinid" integer DEFAULT NULL, "assetmodel" text DEFAULT NULL, "assetserialno" text DEFAULT NULL, "badge" text DEFAULT NULL, "label" text DEFAULT NULL, "manufacturer" text DEFAULT NULL, "manufacturerserialno" text DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "moduleserialno" text DEFAULT NULL, "uniqueidentifier" text DEFAULT NULL, "webuid" integer DEFAULT NULL, "hasattachedasset" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."assetcheckin" AS t ("assetmodel", "assetserialno", "badge", "label", "manufacturer", "manufacturerserialno", "manufactureyear", "moduleserialno", "uniqueidentifier", "webuid", "hasattachedasset") VALUES ($2, $3, $4, $5, $6, $7, $8, $9, $10, $11, coalesce($12, false)) RETURNING t."assetcheckinid" INTO "usp_saveassetcheckin"."assetcheckinid";
+    ELSE
+        UPDATE dbo."assetcheckin" AS t SET "assetmodel" = $2, "assetserialno" = $3, "badge" = $4, "label" = $5, "manufacturer" = $6, "manufacturerserialno" = $7, "manufactureyear" = $8, "moduleserialno" = $9, "uniqueidentifier" = $10, "webuid" = $11, "hasattachedasset" = coalesce($12, false) WHERE t."assetcheckinid" = $1;
+    END IF;
+END $$;
+
+-- Silos/AssetCheckIn_ByUniqueIdentifier
+CREATE TYPE dbo."usp_getassetcheckin_byuniqueidentifier_row" AS ("assetcheckinid" integer, "consignmentclientid" integer, "uniqueidentifier" text, "iscomplete" boolean, "salesorderlineid" integer);
+CREATE FUNCTION dbo."usp_getassetcheckin_byuniqueidentifier"("uniqueidentifier" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetcheckin_byuniqueidentifier_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcheckinid",
+           t."consignmentclientid",
+           t."uniqueidentifier",
+           t."iscomplete",
+           t."salesorderlineid"
+    FROM dbo."assetcheckin" t
+    WHERE ($1 IS NULL OR upper(t."uniqueidentifier") = upper($1))
+    ORDER BY t."assetcheckinid"
+$$;
+
+-- Silos/AssetCheckIn_Complete
+CREATE FUNCTION dbo."usp_processassetcheckin_complete"(INOUT "assetcheckinid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetCheckIn_Complete', "usp_processassetcheckin_complete"."assetcheckinid", '@AssetCheckinID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/AssetCheckIn_List
+CREATE TYPE dbo."usp_getassetcheckin_list_row" AS ("addeddatetime" timestamp, "assetcheckinid" integer, "assetmodelid" integer, "assetserialno" text, "assettypename" text, "badge" text, "badgeclientid" integer, "deliverypalletstocklocationname" text, "label" text, "labelclientid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "uniqueidentifier" text, "assettypeid" integer, "trafficlightid" integer, "isnotsuccess" boolean, "assetmodel" text, "manufacturer" text, "shorterrormessage" text, "shortwarningmessage" text, "salesorderid" integer, "laneno" text, "conveyorstatusname" text, "filterconveyorstatusid" integer, "hasattachedasset" boolean);
+CREATE FUNCTION dbo."usp_getassetcheckin_list"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "filterconveyorstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetcheckin_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addeddatetime",
+           t."assetcheckinid",
+           t."assetmodelid",
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."badge",
+           t."badgeclientid",
+           t."deliverypalletstocklocationname",
+           t."label",
+           t."labelclientid",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           t."uniqueidentifier",
+           t."assettypeid",
+           t."trafficlightid",
+           t."isnotsuccess",
+           t."assetmodel",
+           t."manufacturer",
+           t."shorterrormessage",
+           t."shortwarningmessage",
+           t."salesorderid",
+           t."laneno",
+           t."conveyorstatusname",
+           t."filterconveyorstatusid",
+           t."hasattachedasset"
+    FROM dbo."assetcheckin" t
+    ORDER BY t."assetcheckinid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetCheckInFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetCheckInFile
+CREATE FUNCTION dbo."usp_saveassetcheckinfile"(INOUT "assetcheckinfileid" integer DEFAULT NULL, "assetcheckinid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."assetcheckinfile" AS t ("assetcheckinid", "filerefid") VALUES ($2, $3) RETURNING t."assetcheckinfileid" INTO "usp_saveassetcheckinfile"."assetcheckinfileid";
+    ELSE
+        UPDATE dbo."assetcheckinfile" AS t SET "assetcheckinid" = $2, "filerefid" = $3 WHERE t."assetcheckinfileid" = $1;
+    END IF;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetEvent
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetEvent
+CREATE TYPE dbo."usp_getassetevent_row" AS ("asseteventtypename" text, "assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "consignmentclientname" text, "dispatchloadnotext" text, "dispatchorderfullname" text, "dispatchtofulladdress" text, "locationname" text, "processeddatetime" timestamp, "returnreasonname" text, "thnreportmodelgroupname" text, "trackingcode" text);
+CREATE FUNCTION dbo."usp_getassetevent"()
+RETURNS SETOF dbo."usp_getassetevent_row" LANGUAGE sql STABLE AS $$
+    SELECT t."asseteventtypename",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypename",
+           t."compositeownerclientname",
+           t."consignmentclientname",
+           t."dispatchloadnotext",
+           t."dispatchorderfullname",
+           t."dispatchtofulladdress",
+           t."locationname",
+           t."processeddatetime",
+           t."returnreasonname",
+           t."thnreportmodelgroupname",
+           t."trackingcode"
+    FROM dbo."assetevent" t
+    ORDER BY t."asseteventid"
+$$;
+
+-- Silos/AssetEvent_Refresh
+CREATE FUNCTION dbo."usp_processassetevent_refresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetEvent_Refresh', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetInstance
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetInstance
+CREATE TYPE dbo."usp_getassetinstance_row" AS ("assetinstanceid" integer, "assetserialno" text, "assettypename" text, "reverserepairchildassettype" text);
+CREATE FUNCTION dbo."usp_getassetinstance"("assetinstanceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetinstance_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetinstanceid",
+           t."assetserialno",
+           t."assettypename",
+           t."reverserepairchildassettype"
+    FROM dbo."assetinstance" t
+    WHERE ($1 IS NULL OR t."assetinstanceid" = $1)
+    ORDER BY t."assetinstanceid"
+$$;
+
+-- Silos/AssetInstance
+CREATE FUNCTION dbo."usp_deleteassetinstance"("assetinstanceid" integer DEFAULT NULL, "issystem" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."assetinstance" t WHERE t."assetinstanceid" = $1;
+END $$;
+
+-- Silos/AssetInstance_UpdateReverseRepairYNAnswerID
+CREATE FUNCTION dbo."usp_processassetinstance_updatereverserepairynanswerid"("assetinstanceid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetInstance_UpdateReverseRepairYNAnswerID', "usp_processassetinstance_updatereverserepairynanswerid"."assetinstanceid", '@AssetInstanceID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetMatchType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetMatchType
+CREATE TYPE dbo."usp_getassetmatchtype_row" AS ("assetmatchtypeid" integer, "assetmatchtypename" text, "isallcheckedinasset" boolean);
+CREATE FUNCTION dbo."usp_getassetmatchtype"("isallcheckedinasset" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetmatchtype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmatchtypeid",
+           t."assetmatchtypename",
+           t."isallcheckedinasset"
+    FROM dbo."assetmatchtype" t
+    ORDER BY t."assetmatchtypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetModel
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetModel
+CREATE TYPE dbo."usp_getassetmodel_row" AS ("assetmodelid" integer, "assettypeid" integer, "assetmodelname" text, "hasmoduleserialno" boolean, "hasassettypemoduleserialno" boolean, "isactive" boolean, "assetmodeltext" text, "manufacturermodelcount" integer, "hazardgroupid" integer, "smartmetergroupid" integer, "hassmartmetergroup" boolean, "hazardgroupname" text, "smartmetergroupname" text, "assettypename" text);
+CREATE FUNCTION dbo."usp_getassetmodel"("assettypeid" integer DEFAULT NULL, "assetmodelname" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetmodel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assettypeid",
+           t."assetmodelname",
+           t."hasmoduleserialno",
+           t."hasassettypemoduleserialno",
+           t."isactive",
+           t."assetmodeltext",
+           (SELECT count(*)::int FROM dbo."manufacturermodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."hazardgroupid",
+           t."smartmetergroupid",
+           t."hassmartmetergroup",
+           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
+           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid")
+    FROM dbo."assetmodel" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+      AND ($2 IS NULL OR upper(t."assetmodelname") = upper($2))
+      AND (NOT coalesce($3, false) OR t."isactive")
+      AND ($4 IS NULL OR t."hazardgroupid" = $4)
+      AND ($5 IS NULL OR t."smartmetergroupid" = $5)
+    ORDER BY t."assetmodelid"
+$$;
+
+-- Silos/AssetModel
+CREATE FUNCTION dbo."usp_saveassetmodel"(INOUT "assetmodelid" integer DEFAULT NULL, "assetmodelname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "hasmoduleserialno" boolean DEFAULT NULL, "isactive" boolean DEFAULT NULL, "assetmodeltext" text DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."assetmodel" AS t ("assetmodelname", "assettypeid", "hasmoduleserialno", "isactive", "assetmodeltext", "hazardgroupid", "smartmetergroupid") VALUES ($2, $3, coalesce($4, false), coalesce($5, false), $6, $7, $8) RETURNING t."assetmodelid" INTO "usp_saveassetmodel"."assetmodelid";
+    ELSE
+        UPDATE dbo."assetmodel" AS t SET "assetmodelname" = $2, "assettypeid" = $3, "hasmoduleserialno" = coalesce($4, false), "isactive" = coalesce($5, false), "assetmodeltext" = $6, "hazardgroupid" = $7, "smartmetergroupid" = $8 WHERE t."assetmodelid" = $1;
+    END IF;
+END $$;
+
+-- Silos/AssetModel
+CREATE FUNCTION dbo."usp_deleteassetmodel"("assetmodelid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."assetmodel" t WHERE t."assetmodelid" = $1;
+END $$;
+
+-- Silos/AssetModel_ByServiceContract
+CREATE TYPE dbo."usp_getassetmodel_byservicecontract_row" AS ("assetmodelid" integer, "assetmodelname" text, "servicecontractid" integer);
+CREATE FUNCTION dbo."usp_getassetmodel_byservicecontract"("servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetmodel_byservicecontract_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."servicecontractid"
+    FROM dbo."assetmodel" t
+    ORDER BY t."assetmodelid"
+$$;
+
+-- Silos/AssetModel_ForeignAssetDecisionInProgress
+CREATE TYPE dbo."usp_getassetmodel_foreignassetdecisioninprogress_row" AS ("assetmodelfullname" text, "assetmodelid" integer, "assettypeid" integer, "clientid" integer);
+CREATE FUNCTION dbo."usp_getassetmodel_foreignassetdecisioninprogress"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetmodel_foreignassetdecisioninprogress_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelfullname",
+           t."assetmodelid",
+           t."assettypeid",
+           t."clientid"
+    FROM dbo."assetmodel" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+    ORDER BY t."assetmodelid"
+$$;
+
+-- Silos/AssetModel_InclAllModels
+CREATE TYPE dbo."usp_getassetmodel_inclallmodels_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "isactive" boolean);
+CREATE FUNCTION dbo."usp_getassetmodel_inclallmodels"("assettypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetmodel_inclallmodels_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."assettypeid",
+           t."isactive"
+    FROM dbo."assetmodel" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+      AND (NOT coalesce($2, false) OR t."isactive")
+    ORDER BY t."assetmodelid"
+$$;
+
+-- Silos/AssetModel_InclUnknown
+CREATE TYPE dbo."usp_getassetmodel_inclunknown_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "hasmoduleserialno" boolean, "isactive" boolean);
+CREATE FUNCTION dbo."usp_getassetmodel_inclunknown"("assettypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetmodel_inclunknown_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."assettypeid",
+           t."hasmoduleserialno",
+           t."isactive"
+    FROM dbo."assetmodel" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+      AND (NOT coalesce($2, false) OR t."isactive")
+    ORDER BY t."assetmodelid"
+$$;
+
+-- Silos/AssetModel_MergeDuplicate
+CREATE FUNCTION dbo."usp_processassetmodel_mergeduplicate"(INOUT "assetmodelid" integer DEFAULT NULL, "newassetmodelid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."assetmodel" AS t ("newassetmodelid") VALUES ($2) RETURNING t."assetmodelid" INTO "usp_processassetmodel_mergeduplicate"."assetmodelid";
+    ELSE
+        UPDATE dbo."assetmodel" AS t SET "newassetmodelid" = coalesce($2, t."newassetmodelid") WHERE t."assetmodelid" = $1;
+    END IF;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetModel_MergeDuplicate', "usp_processassetmodel_mergeduplicate"."assetmodelid", '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@NewAssetModelID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/AssetModel_RepatAssetDecisionInProgress
+CREATE TYPE dbo."usp_getassetmodel_repatassetdecisioninprogress_row" AS ("assetmodelfullname" text, "assetmodelid" integer, "assettypeid" integer, "clientid" integer);
+CREATE FUNCTION dbo."usp_getassetmodel_repatassetdecisioninprogress"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetmodel_repatassetdecisioninprogress_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelfullname",
+           t."assetmodelid",
+           t."assettypeid",
+           t."clientid"
+    FROM dbo."assetmodel" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+    ORDER BY t."assetmodelid"
+$$;
+
+-- Silos/AssetModel_SimpleList
+CREATE TYPE dbo."usp_getassetmodel_simplelist_row" AS ("assetmodelid" integer, "assettypeid" integer, "hasmoduleserialno" boolean, "assetmodelname" text, "isactive" boolean);
+CREATE FUNCTION dbo."usp_getassetmodel_simplelist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetmodel_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assettypeid",
+           t."hasmoduleserialno",
+           t."assetmodelname",
+           t."isactive"
+    FROM dbo."assetmodel" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND (NOT coalesce($3, false) OR t."isactive")
+    ORDER BY t."assetmodelid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetPreCheckIn
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetPreCheckIn
+CREATE TYPE dbo."usp_getassetprecheckin_row" AS ("assetprecheckinid" integer, "returnreasonid" integer, "trackingcode" text, "consignmentclientid" integer, "consignmentclientname" text);
+CREATE FUNCTION dbo."usp_getassetprecheckin"("assetprecheckinid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetprecheckin_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetprecheckinid",
+           t."returnreasonid",
+           t."trackingcode",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid")
+    FROM dbo."assetprecheckin" t
+    WHERE ($1 IS NULL OR t."assetprecheckinid" = $1)
+    ORDER BY t."assetprecheckinid"
+$$;
+
+-- Silos/AssetPreCheckIn
+CREATE FUNCTION dbo."usp_saveassetprecheckin"(INOUT "assetprecheckinid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "trackingcode" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."assetprecheckin" AS t ("returnreasonid", "trackingcode", "consignmentclientid") VALUES ($2, $3, $4) RETURNING t."assetprecheckinid" INTO "usp_saveassetprecheckin"."assetprecheckinid";
+    ELSE
+        UPDATE dbo."assetprecheckin" AS t SET "returnreasonid" = $2, "trackingcode" = $3, "consignmentclientid" = $4 WHERE t."assetprecheckinid" = $1;
+    END IF;
+END $$;
+
+-- Silos/AssetPreCheckIn
+CREATE FUNCTION dbo."usp_deleteassetprecheckin"("assetprecheckinid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."assetprecheckin" t WHERE t."assetprecheckinid" = $1;
+END $$;
+
+-- Silos/AssetPreCheckIn_List
+CREATE TYPE dbo."usp_getassetprecheckin_list_row" AS ("assetprecheckinid" integer, "returnreasonname" text, "trackingcode" text, "clientid" integer, "assetprecheckinitemcount" integer, "consignmentclientid" integer, "consignmentclientname" text);
+CREATE FUNCTION dbo."usp_getassetprecheckin_list"()
+RETURNS SETOF dbo."usp_getassetprecheckin_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetprecheckinid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."trackingcode",
+           t."clientid",
+           (SELECT count(*)::int FROM dbo."assetprecheckinitem" x WHERE x."assetprecheckinid" = t."assetprecheckinid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid")
+    FROM dbo."assetprecheckin" t
+    ORDER BY t."assetprecheckinid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetPreCheckInItem
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetPreCheckInItem
+CREATE TYPE dbo."usp_getassetprecheckinitem_row" AS ("assetprecheckinid" integer, "assetprecheckinitemid" integer, "assetserialno" text, "trackingcode" text, "workreqatcheckinynanswerid" integer, "consignmentclientid" integer);
+CREATE FUNCTION dbo."usp_getassetprecheckinitem"()
+RETURNS SETOF dbo."usp_getassetprecheckinitem_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetprecheckinid",
+           t."assetprecheckinitemid",
+           t."assetserialno",
+           t."trackingcode",
+           t."workreqatcheckinynanswerid",
+           t."consignmentclientid"
+    FROM dbo."assetprecheckinitem" t
+    ORDER BY t."assetprecheckinitemid"
+$$;
+
+-- Silos/AssetPreCheckInItem
+CREATE FUNCTION dbo."usp_saveassetprecheckinitem"("assetprecheckinid" integer DEFAULT NULL, INOUT "assetprecheckinitemid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "workreqatcheckinynanswerid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."assetprecheckinitem" AS t ("assetprecheckinid", "assetserialno", "workreqatcheckinynanswerid") VALUES ($1, $3, $4) RETURNING t."assetprecheckinitemid" INTO "usp_saveassetprecheckinitem"."assetprecheckinitemid";
+    ELSE
+        UPDATE dbo."assetprecheckinitem" AS t SET "assetprecheckinid" = $1, "assetserialno" = $3, "workreqatcheckinynanswerid" = $4 WHERE t."assetprecheckinitemid" = $2;
+    END IF;
+END $$;
+
+-- Silos/AssetPreCheckInItem
+CREATE FUNCTION dbo."usp_deleteassetprecheckinitem"("assetprecheckinitemid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."assetprecheckinitem" t WHERE t."assetprecheckinitemid" = $1;
+END $$;
+
+-- Silos/AssetPreCheckInItem_ByAssetSerialNo
+CREATE TYPE dbo."usp_getassetprecheckinitem_byassetserialno_row" AS ("assetserialno" text, "returnreasonid" integer, "returnreasonname" text, "hasunusedprecheckinitem" boolean, "consignmentclientid" integer, "workreqatcheckinynanswerisyes" boolean);
+CREATE FUNCTION dbo."usp_getassetprecheckinitem_byassetserialno"("assetserialno" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetprecheckinitem_byassetserialno_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."hasunusedprecheckinitem",
+           t."consignmentclientid",
+           t."workreqatcheckinynanswerisyes"
+    FROM dbo."assetprecheckinitem" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+    ORDER BY t."assetprecheckinitemid"
+$$;
+
+-- Silos/AssetPreCheckInItem_ExportList
+CREATE TYPE dbo."usp_getassetprecheckinitem_exportlist_row" AS ("addedbyuid" integer, "addedbyuserdisplayname" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetprecheckinitemid" integer, "assetprecheckinstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkedinbyuid" integer, "checkedinbyuserdisplayname" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "returnreasonid" integer, "returnreasonname" text, "trackingcode" text, "trafficlightid" integer, "workreqatcheckinisyes" text, "filterassetprecheckinstatusid" integer);
+CREATE FUNCTION dbo."usp_getassetprecheckinitem_exportlist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "checkedinfromdate" date DEFAULT NULL, "checkedintodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "checkedinbyuid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "trackingcode" text DEFAULT NULL, "filterassetprecheckinstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetprecheckinitem_exportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedbyuid",
+           t."addedbyuserdisplayname",
+           t."addeddatetime",
+           t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetprecheckinitemid",
+           (SELECT x."assetprecheckinstatusname" FROM dbo."assetprecheckinstatus" x WHERE x."assetprecheckinstatusid" = t."assetprecheckinstatusid"),
+           t."assetserialno",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."checkedinbyuid",
+           t."checkedinbyuserdisplayname",
+           t."checkedindatetime",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."trackingcode",
+           t."trafficlightid",
+           t."workreqatcheckinisyes",
+           t."filterassetprecheckinstatusid"
+    FROM dbo."assetprecheckinitem" t
+    WHERE ($7 IS NULL OR upper(t."assetserialno") = upper($7))
+    ORDER BY t."assetprecheckinitemid"
+$$;
+
+-- Silos/AssetPreCheckInItem_FullList
+CREATE TYPE dbo."usp_getassetprecheckinitem_fulllist_row" AS ("addedbyuid" integer, "addedbyuserdisplayname" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetprecheckinitemid" integer, "assetprecheckinstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkedinbyuid" integer, "checkedinbyuserdisplayname" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "returnreasonid" integer, "returnreasonname" text, "trackingcode" text, "trafficlightid" integer, "workreqatcheckinisyes" text, "assetid" integer, "filterassetprecheckinstatusid" integer, "hassalesorderlineid" integer);
+CREATE FUNCTION dbo."usp_getassetprecheckinitem_fulllist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "checkedinfromdate" date DEFAULT NULL, "checkedintodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "checkedinbyuid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "trackingcode" text DEFAULT NULL, "filterassetprecheckinstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetprecheckinitem_fulllist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedbyuid",
+           t."addedbyuserdisplayname",
+           t."addeddatetime",
+           t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetprecheckinitemid",
+           (SELECT x."assetprecheckinstatusname" FROM dbo."assetprecheckinstatus" x WHERE x."assetprecheckinstatusid" = t."assetprecheckinstatusid"),
+           t."assetserialno",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."checkedinbyuid",
+           t."checkedinbyuserdisplayname",
+           t."checkedindatetime",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."trackingcode",
+           t."trafficlightid",
+           t."workreqatcheckinisyes",
+           t."assetid",
+           t."filterassetprecheckinstatusid",
+           t."hassalesorderlineid"
+    FROM dbo."assetprecheckinitem" t
+    WHERE ($7 IS NULL OR upper(t."assetserialno") = upper($7))
+    ORDER BY t."assetprecheckinitemid"
+$$;
+
+-- Silos/AssetPreCheckInItem_List
+CREATE TYPE dbo."usp_getassetprecheckinitem_list_row" AS ("assetprecheckinid" integer, "assetprecheckinitemid" integer, "assetserialno" text, "workreqatcheckinynanswer" text, "consignmentclientid" integer);
+CREATE FUNCTION dbo."usp_getassetprecheckinitem_list"("consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetprecheckinitem_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetprecheckinid",
+           t."assetprecheckinitemid",
+           t."assetserialno",
+           t."workreqatcheckinynanswer",
+           t."consignmentclientid"
+    FROM dbo."assetprecheckinitem" t
+    ORDER BY t."assetprecheckinitemid"
+$$;
+
+-- Silos/AssetPreCheckInItem_Search
+CREATE TYPE dbo."usp_getassetprecheckinitem_search_row" AS ("assetserialno" text, "consignmentclientid" integer, "hasunusedprecheckinitem" boolean, "parentassetinstanceid" integer, "returnreasonid" integer, "returnreasonname" text, "workreqatcheckinynanswerisyes" boolean);
+CREATE FUNCTION dbo."usp_getassetprecheckinitem_search"("assetserialno" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "parentassetinstanceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetprecheckinitem_search_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."consignmentclientid",
+           t."hasunusedprecheckinitem",
+           t."parentassetinstanceid",
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."workreqatcheckinynanswerisyes"
+    FROM dbo."assetprecheckinitem" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+    ORDER BY t."assetprecheckinitemid"
+$$;
+
+-- Silos/AssetPreCheckInItem_SummaryList
+CREATE TYPE dbo."usp_getassetprecheckinitem_summarylist_row" AS ("assetprecheckinitemcount" integer, "assetprecheckinstatusid" integer, "assetprecheckinstatusname" text);
+CREATE FUNCTION dbo."usp_getassetprecheckinitem_summarylist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetprecheckinitem_summarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetprecheckinitemcount",
+           t."assetprecheckinstatusid",
+           (SELECT x."assetprecheckinstatusname" FROM dbo."assetprecheckinstatus" x WHERE x."assetprecheckinstatusid" = t."assetprecheckinstatusid")
+    FROM dbo."assetprecheckinitem" t
+    ORDER BY t."assetprecheckinitemid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetPreCheckInStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetPreCheckInStatus
+CREATE TYPE dbo."usp_getassetprecheckinstatus_row" AS ("assetprecheckinstatusid" integer, "assetprecheckinstatusname" text);
+CREATE FUNCTION dbo."usp_getassetprecheckinstatus"()
+RETURNS SETOF dbo."usp_getassetprecheckinstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetprecheckinstatusid",
+           t."assetprecheckinstatusname"
+    FROM dbo."assetprecheckinstatus" t
+    ORDER BY t."assetprecheckinstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetServiceFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetServiceFile
+CREATE TYPE dbo."usp_getassetservicefile_row" AS ("assetservicefileid" integer, "assetserviceitemid" integer, "lastupdatedtext" text, "filerefid" integer, "clientid" integer, "filesizemb" numeric, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getassetservicefile"()
+RETURNS SETOF dbo."usp_getassetservicefile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetservicefileid",
+           t."assetserviceitemid",
+           t."lastupdatedtext",
+           t."filerefid",
+           t."clientid",
+           t."filesizemb",
+           t."filereffullname"
+    FROM dbo."assetservicefile" t
+    ORDER BY t."assetservicefileid"
+$$;
+
+-- Silos/AssetServiceFile
+CREATE FUNCTION dbo."usp_saveassetservicefile"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."assetservicefile" DEFAULT VALUES;
+END $$;
+
+-- Silos/AssetServiceFile
+CREATE FUNCTION dbo."usp_deleteassetservicefile"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    NULL;  -- nothing the tables hold matches its parameters
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetServiceItem
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetServiceItem
+CREATE TYPE dbo."usp_getassetserviceitem_row" AS ("assetserviceitemid" integer);
+CREATE FUNCTION dbo."usp_getassetserviceitem"("assetserviceitemid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetserviceitem_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserviceitemid"
+    FROM dbo."assetserviceitem" t
+    WHERE ($1 IS NULL OR t."assetserviceitemid" = $1)
+    ORDER BY t."assetserviceitemid"
+$$;
+
+-- Silos/AssetServiceItem
+CREATE FUNCTION dbo."usp_saveassetserviceitem"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."assetserviceitem" DEFAULT VALUES;
+END $$;
+
+-- Silos/AssetServiceItem_CodeAndFailureExport
+CREATE TYPE dbo."usp_getassetserviceitem_codeandfailureexport_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetserviceitemstatusname" text, "assetstatusname" text, "assettypeid" integer, "failurecategoryid" integer, "failurecategoryname" text, "filterassetserviceitemstatusid" integer, "isinstock" boolean, "islast" boolean, "posttestresulttext" text, "pretestresulttext" text, "processeddatetime" timestamp, "repairsuccessynanswerid" integer, "repairsuccessynanswername" text, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemfullname" text, "serviceitemnotes" text, "serviceitemtypeid" integer, "softwarecode" text, "assettypename" text, "consignmentclientname" text, "consignmentclientid" integer);
+CREATE FUNCTION dbo."usp_getassetserviceitem_codeandfailureexport"("processedfromdate" date DEFAULT NULL, "processedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetserviceitemstatusid" integer DEFAULT NULL, "isinstock" boolean DEFAULT NULL, "islast" boolean DEFAULT NULL, "repairsuccessynanswerid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "serviceitemtypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetserviceitem_codeandfailureexport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           t."assetserviceitemstatusname",
+           t."assetstatusname",
+           t."assettypeid",
+           t."failurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."failurecategoryid"),
+           t."filterassetserviceitemstatusid",
+           t."isinstock",
+           t."islast",
+           t."posttestresulttext",
+           t."pretestresulttext",
+           t."processeddatetime",
+           t."repairsuccessynanswerid",
+           (SELECT x."ynanswername" FROM dbo."ynanswer" x WHERE x."ynanswerid" = t."repairsuccessynanswerid"),
+           t."salesorderno",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."serviceitemfullname",
+           t."serviceitemnotes",
+           t."serviceitemtypeid",
+           t."softwarecode",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."consignmentclientid"
+    FROM dbo."assetserviceitem" t
+    WHERE ($11 IS NULL OR t."servicecontractid" = $11)
+    ORDER BY t."assetserviceitemid"
+$$;
+
+-- Silos/AssetServiceItem_CodeAndFailureList
+CREATE TYPE dbo."usp_getassetserviceitem_codeandfailurelist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetserviceitemid" integer, "assetserviceitemstatusname" text, "assetstatusname" text, "assettypeid" integer, "consignmentclientid" integer, "failurecategoryid" integer, "failurecategoryname" text, "filterassetserviceitemstatusid" integer, "isinstock" boolean, "islast" boolean, "posttestresulttext" text, "pretestresulttext" text, "processeddatetime" timestamp, "repairsuccessynanswerid" integer, "repairsuccessynanswername" text, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemfullname" text, "serviceitemshortnotes" text, "serviceitemtypeid" integer, "softwarecode" text);
+CREATE FUNCTION dbo."usp_getassetserviceitem_codeandfailurelist"("processedfromdate" date DEFAULT NULL, "processedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetserviceitemstatusid" integer DEFAULT NULL, "isinstock" boolean DEFAULT NULL, "islast" boolean DEFAULT NULL, "repairsuccessynanswerid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "serviceitemtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetserviceitem_codeandfailurelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           t."assetserviceitemid",
+           t."assetserviceitemstatusname",
+           t."assetstatusname",
+           t."assettypeid",
+           t."consignmentclientid",
+           t."failurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."failurecategoryid"),
+           t."filterassetserviceitemstatusid",
+           t."isinstock",
+           t."islast",
+           t."posttestresulttext",
+           t."pretestresulttext",
+           t."processeddatetime",
+           t."repairsuccessynanswerid",
+           (SELECT x."ynanswername" FROM dbo."ynanswer" x WHERE x."ynanswerid" = t."repairsuccessynanswerid"),
+           t."salesorderno",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."serviceitemfullname",
+           t."serviceitemshortnotes",
+           t."serviceitemtypeid",
+           t."softwarecode"
+    FROM dbo."assetserviceitem" t
+    WHERE ($12 IS NULL OR t."servicecontractid" = $12)
+    ORDER BY t."assetserviceitemid"
+$$;
+
+-- Silos/AssetServiceItem_CodeAndFailureRefresh
+CREATE FUNCTION dbo."usp_processassetserviceitem_codeandfailurerefresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetServiceItem_CodeAndFailureRefresh', NULL, NULL);
+END $$;
+
+-- Silos/AssetServiceItem_List
+CREATE TYPE dbo."usp_getassetserviceitem_list_row" AS ("assetserviceitemid" integer, "trafficlightid" integer, "serviceitemtypeid" integer, "salesorderlineid" integer, "assetserviceitemstatusname" text, "serviceitemfullname" text, "compositefailurecode" text, "assetservicefilecount" integer, "canhaveassetservicefile" boolean, "processedtext" text, "resultstext" text);
+CREATE FUNCTION dbo."usp_getassetserviceitem_list"("serviceitemtypeid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetserviceitem_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserviceitemid",
+           t."trafficlightid",
+           t."serviceitemtypeid",
+           t."salesorderlineid",
+           t."assetserviceitemstatusname",
+           t."serviceitemfullname",
+           t."compositefailurecode",
+           (SELECT count(*)::int FROM dbo."assetservicefile" x WHERE x."assetserviceitemid" = t."assetserviceitemid"),
+           t."canhaveassetservicefile",
+           t."processedtext",
+           t."resultstext"
+    FROM dbo."assetserviceitem" t
+    WHERE ($2 IS NULL OR t."salesorderlineid" = $2)
+    ORDER BY t."assetserviceitemid"
+$$;
+
+-- Silos/AssetServiceItem_Refresh
+CREATE FUNCTION dbo."usp_processassetserviceitem_refresh"("servicecontractid" integer DEFAULT NULL, "serviceitemid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetServiceItem_Refresh', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL') || ', ' || '@ServiceItemID=' || coalesce($2::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetServiceItemStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetServiceItemStatus
+CREATE TYPE dbo."usp_getassetserviceitemstatus_row" AS ("assetserviceitemstatusid" integer, "assetserviceitemstatusname" text);
+CREATE FUNCTION dbo."usp_getassetserviceitemstatus"()
+RETURNS SETOF dbo."usp_getassetserviceitemstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserviceitemstatusid",
+           t."assetserviceitemstatusname"
+    FROM dbo."assetserviceitemstatus" t
+    ORDER BY t."assetserviceitemstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetStatus
+CREATE TYPE dbo."usp_getassetstatus_row" AS ("assetstatusid" integer, "assetstatusname" text, "trafficlightid" integer, "canbeservicecontracttransfer" boolean, "isallcheckedinandnottransferred" boolean, "isallinstock" boolean, "isnotcomposite" boolean, "canbedispatchapproval" boolean, "compositecanbedestructionapproval" boolean, "isallcriticalfailwithwarranty" boolean, "ischeckedinservicecontractreq" boolean, "isallrepatasset" boolean);
+CREATE FUNCTION dbo."usp_getassetstatus"("assetstatusid" integer DEFAULT NULL, "canbeservicecontracttransfer" boolean DEFAULT NULL, "isallcheckedinandnottransferred" boolean DEFAULT NULL, "isallinstock" boolean DEFAULT NULL, "isnotcomposite" boolean DEFAULT NULL, "canbedispatchapproval" boolean DEFAULT NULL, "compositecanbedestructionapproval" boolean DEFAULT NULL, "isallrepatasset" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetstatusid",
+           t."assetstatusname",
+           t."trafficlightid",
+           t."canbeservicecontracttransfer",
+           t."isallcheckedinandnottransferred",
+           t."isallinstock",
+           t."isnotcomposite",
+           t."canbedispatchapproval",
+           t."compositecanbedestructionapproval",
+           t."isallcriticalfailwithwarranty",
+           t."ischeckedinservicecontractreq",
+           t."isallrepatasset"
+    FROM dbo."assetstatus" t
+    WHERE ($1 IS NULL OR t."assetstatusid" = $1)
+    ORDER BY t."assetstatusid"
+$$;
+
+-- Silos/AssetStatus_CurrentList
+CREATE TYPE dbo."usp_getassetstatus_currentlist_row" AS ("assetmodelid" integer, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "hastotalcount" boolean, "isnotpendingdelivery" boolean, "manufacturerid" integer, "ownerclientid" integer, "servicetypeid" integer, "totalcount" integer);
+CREATE FUNCTION dbo."usp_getassetstatus_currentlist"("assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "isnotpendingdelivery" boolean DEFAULT NULL, "servicetypeid" integer DEFAULT NULL, "consignmentarrivalfromdate" date DEFAULT NULL, "consignmentarrivaltodate" date DEFAULT NULL, "processingcompletefromdate" date DEFAULT NULL, "processingcompletetodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetstatus_currentlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetstatusid",
+           t."assetstatusname",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."consignmentclientid",
+           t."hastotalcount",
+           t."isnotpendingdelivery",
+           t."manufacturerid",
+           t."ownerclientid",
+           t."servicetypeid",
+           t."totalcount"
+    FROM dbo."assetstatus" t
+    WHERE ($1 IS NULL OR t."assetstatusid" = $1)
+    ORDER BY t."assetstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetStatusHistory
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetStatusHistory_Refresh
+CREATE FUNCTION dbo."usp_processassetstatushistory_refresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStatusHistory_Refresh', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetStorage
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetStorage
+CREATE TYPE dbo."usp_getassetstorage_row" AS ("assetstorageid" integer, "enddate" date, "salesorderlineid" integer, "startdate" date, "lastupdatedtext" text, "addedtext" text, "assetstoragedays" integer, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getassetstorage"("salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetstorage_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetstorageid",
+           t."enddate",
+           t."salesorderlineid",
+           t."startdate",
+           t."lastupdatedtext",
+           t."addedtext",
+           t."assetstoragedays",
+           t."trafficlightid"
+    FROM dbo."assetstorage" t
+    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
+    ORDER BY t."assetstorageid"
+$$;
+
+-- Silos/AssetStorage
+CREATE FUNCTION dbo."usp_saveassetstorage"(INOUT "assetstorageid" integer DEFAULT NULL, "enddate" date DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "startdate" date DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."assetstorage" AS t ("enddate", "salesorderlineid", "startdate") VALUES ($2, $3, $4) RETURNING t."assetstorageid" INTO "usp_saveassetstorage"."assetstorageid";
+    ELSE
+        UPDATE dbo."assetstorage" AS t SET "enddate" = $2, "salesorderlineid" = $3, "startdate" = $4 WHERE t."assetstorageid" = $1;
+    END IF;
+END $$;
+
+-- Silos/AssetStorage
+CREATE FUNCTION dbo."usp_deleteassetstorage"("assetstorageid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."assetstorage" t WHERE t."assetstorageid" = $1;
+END $$;
+
+-- Silos/AssetStorage_Add
+CREATE FUNCTION dbo."usp_processassetstorage_add"("salesorderlineid" integer DEFAULT NULL, INOUT "assetcount" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."assetstorage" AS t ("salesorderlineid", "stockcagestocklocationname", "locationid") VALUES ($1, $3, $4);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Add', NULL, '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetCount=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL'));
+END $$;
+
+-- Silos/AssetStorage_Auto
+CREATE FUNCTION dbo."usp_processassetstorage_auto"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Auto', NULL, NULL);
+END $$;
+
+-- Silos/AssetStorage_End
+CREATE FUNCTION dbo."usp_processassetstorage_end"("salesorderlineid" integer DEFAULT NULL, INOUT "assetcount" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_End', NULL, '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetCount=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL'));
+END $$;
+
+-- Silos/AssetStorage_List
+CREATE TYPE dbo."usp_getassetstorage_list_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "storagedaycount" integer, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text, "handlingunitstocklocationname" text);
+CREATE FUNCTION dbo."usp_getassetstorage_list"("fromdate" date DEFAULT NULL, "todate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetstorage_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           t."assetstatusname",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."checkedindatetime",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."salesorderlineid",
+           t."salesorderno",
+           t."servicecontractname",
+           t."storagedaycount",
+           t."stocklayerstocklocationfullname",
+           t."criticalfailurecategoryname",
+           t."handlingunitstocklocationname"
+    FROM dbo."assetstorage" t
+    ORDER BY t."assetstorageid"
+$$;
+
+-- Silos/AssetStorage_Overnight
+CREATE FUNCTION dbo."usp_processassetstorage_overnight"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Overnight', NULL, NULL);
+END $$;
+
+-- Silos/AssetStorage_ReportList
+CREATE TYPE dbo."usp_getassetstorage_reportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "salesorderno" integer, "servicecontractname" text, "storagedaycount" integer, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text);
+CREATE FUNCTION dbo."usp_getassetstorage_reportlist"("fromdate" date DEFAULT NULL, "todate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetstorage_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           t."assetstatusname",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."checkedindatetime",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."salesorderno",
+           t."servicecontractname",
+           t."storagedaycount",
+           t."stocklayerstocklocationfullname",
+           t."criticalfailurecategoryname"
+    FROM dbo."assetstorage" t
+    ORDER BY t."assetstorageid"
+$$;
+
+-- Silos/AssetStorage_SummaryList
+CREATE TYPE dbo."usp_getassetstorage_summarylist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "servicecontractname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "totalassetcount" integer, "totalstoragedaycount" integer, "criticalfailurecategoryname" text, "handlingunitstocklocationname" text);
+CREATE FUNCTION dbo."usp_getassetstorage_summarylist"("fromdate" date DEFAULT NULL, "todate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetstorage_summarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetstatusname",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."servicecontractname",
+           t."stockcagestocklocationid",
+           t."stockcagestocklocationname",
+           t."totalassetcount",
+           t."totalstoragedaycount",
+           t."criticalfailurecategoryname",
+           t."handlingunitstocklocationname"
+    FROM dbo."assetstorage" t
+    ORDER BY t."assetstorageid"
+$$;
+
+-- Silos/AssetStorage_Summary_ReportList
+CREATE TYPE dbo."usp_getassetstorage_summary_reportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "servicecontractname" text, "totalassetcount" integer, "totalstoragedaycount" integer, "stockcagestocklocationname" text, "criticalfailurecategoryname" text);
+CREATE FUNCTION dbo."usp_getassetstorage_summary_reportlist"("fromdate" date DEFAULT NULL, "todate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetstorage_summary_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetstatusname",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."servicecontractname",
+           t."totalassetcount",
+           t."totalstoragedaycount",
+           t."stockcagestocklocationname",
+           t."criticalfailurecategoryname"
+    FROM dbo."assetstorage" t
+    ORDER BY t."assetstorageid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- AssetType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/AssetType
+CREATE TYPE dbo."usp_getassettype_row" AS ("assettypeid" integer, "assettypename" text, "hasmoduleserialno" boolean, "addedtext" text, "lastupdatedtext" text, "isnotsystem" boolean, "assettyperef" text, "ewccode" text, "ischeckinphotoreq" boolean, "hassim" boolean, "hassmartmetergroup" boolean, "isreverserepair" boolean, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getassettype"("assettypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassettype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           t."assettypename",
+           t."hasmoduleserialno",
+           t."addedtext",
+           t."lastupdatedtext",
+           t."isnotsystem",
+           t."assettyperef",
+           t."ewccode",
+           t."ischeckinphotoreq",
+           t."hassim",
+           t."hassmartmetergroup",
+           t."isreverserepair",
+           t."isgasregulator"
+    FROM dbo."assettype" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+    ORDER BY t."assettypeid"
+$$;
+
+-- Silos/AssetType
+CREATE FUNCTION dbo."usp_saveassettype"(INOUT "assettypeid" integer DEFAULT NULL, "assettypename" text DEFAULT NULL, "hasmoduleserialno" boolean DEFAULT NULL, "assettyperef" text DEFAULT NULL, "ewccode" text DEFAULT NULL, "ischeckinphotoreq" boolean DEFAULT NULL, "hassim" boolean DEFAULT NULL, "hassmartmetergroup" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."assettype" AS t ("assettypename", "hasmoduleserialno", "assettyperef", "ewccode", "ischeckinphotoreq", "hassim", "hassmartmetergroup") VALUES ($2, coalesce($3, false), $4, $5, coalesce($6, false), coalesce($7, false), coalesce($8, false)) RETURNING t."assettypeid" INTO "usp_saveassettype"."assettypeid";
+    ELSE
+        UPDATE dbo."assettype" AS t SET "assettypename" = $2, "hasmoduleserialno" = coalesce($3, false), "assettyperef" = $4, "ewccode" = $5, "ischeckinphotoreq" = coalesce($6, false), "hassim" = coalesce($7, false), "hassmartmetergroup" = coalesce($8, false) WHERE t."assettypeid" = $1;
+    END IF;
+END $$;
+
+-- Silos/AssetType
+CREATE FUNCTION dbo."usp_deleteassettype"("assettypeid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."assettype" t WHERE t."assettypeid" = $1;
+END $$;
+
+-- Silos/AssetType_ForeignAssetDecisionInProgress
+CREATE TYPE dbo."usp_getassettype_foreignassetdecisioninprogress_row" AS ("assettypefullname" text, "assettypeid" integer, "clientid" integer);
+CREATE FUNCTION dbo."usp_getassettype_foreignassetdecisioninprogress"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassettype_foreignassetdecisioninprogress_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypefullname",
+           t."assettypeid",
+           t."clientid"
+    FROM dbo."assettype" t
+    ORDER BY t."assettypeid"
+$$;
+
+-- Silos/AssetType_MergeDuplicate
+CREATE FUNCTION dbo."usp_processassettype_mergeduplicate"(INOUT "assettypeid" integer DEFAULT NULL, "newassettypeid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."assettype" AS t ("newassettypeid") VALUES ($2) RETURNING t."assettypeid" INTO "usp_processassettype_mergeduplicate"."assettypeid";
+    ELSE
+        UPDATE dbo."assettype" AS t SET "newassettypeid" = coalesce($2, t."newassettypeid") WHERE t."assettypeid" = $1;
+    END IF;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetType_MergeDuplicate', "usp_processassettype_mergeduplicate"."assettypeid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@NewAssetTypeID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/AssetType_RepatAssetDecisionInProgress
+CREATE TYPE dbo."usp_getassettype_repatassetdecisioninprogress_row" AS ("assettypefullname" text, "assettypeid" integer, "clientid" integer);
+CREATE FUNCTION dbo."usp_getassettype_repatassetdecisioninprogress"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassettype_repatassetdecisioninprogress_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypefullname",
+           t."assettypeid",
+           t."clientid"
+    FROM dbo."assettype" t
+    ORDER BY t."assettypeid"
+$$;
+
+-- Silos/AssetType_SimpleList
+CREATE TYPE dbo."usp_getassettype_simplelist_row" AS ("assettypeid" integer, "assettypename" text);
+CREATE FUNCTION dbo."usp_getassettype_simplelist"("assettypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassettype_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           t."assettypename"
+    FROM dbo."assettype" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+    ORDER BY t."assettypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- CalcInStockAsset
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/CalcInStockAsset
+CREATE TYPE dbo."usp_getcalcinstockasset_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "handlingunitstocklocationname" text, "locationname" text, "stocklocationstocklocationname" text, "trackingcode" text, "returnreasonname" text, "stocklocationname" text, "thnreportmodelgroupname" text, "assetmatchtypename" text, "assetstatusname" text, "dispatchedsalesorderlinecount" integer, "repatassetstatusname" text, "badgeclientname" text, "compositeownerclientname" text, "manufacturerserialno" text);
+CREATE FUNCTION dbo."usp_getcalcinstockasset"()
+RETURNS SETOF dbo."usp_getcalcinstockasset_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           t."assettypename",
+           t."consignmentclientname",
+           t."handlingunitstocklocationname",
+           t."locationname",
+           t."stocklocationstocklocationname",
+           t."trackingcode",
+           t."returnreasonname",
+           t."stocklocationname",
+           t."thnreportmodelgroupname",
+           t."assetmatchtypename",
+           t."assetstatusname",
+           t."dispatchedsalesorderlinecount",
+           t."repatassetstatusname",
+           t."badgeclientname",
+           t."compositeownerclientname",
+           t."manufacturerserialno"
+    FROM dbo."calcinstockasset" t
+    ORDER BY t."calcinstockassetid"
+$$;
+
+-- Silos/CalcInStockAsset_Refresh
+CREATE FUNCTION dbo."usp_processcalcinstockasset_refresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessCalcInStockAsset_Refresh', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- CalcStockLocation
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/CalcStockLocation_StockAnalysis
+CREATE FUNCTION dbo."usp_getcalcstocklocation_stockanalysis"("consignmentclientid" integer DEFAULT NULL, "hasmixedstatus" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isalldestructionapproved" boolean DEFAULT NULL, "isalldispatchapproved" boolean DEFAULT NULL, "hasasset" boolean DEFAULT NULL)
+RETURNS SETOF dbo."calcstocklocation" LANGUAGE sql STABLE AS $$
+    SELECT t.* FROM dbo."calcstocklocation" t
+    ORDER BY t."calcstocklocationid"
+$$;
+
+-- Silos/CalcStockLocation_StockAnalysisRefresh
+CREATE FUNCTION dbo."usp_processcalcstocklocation_stockanalysisrefresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessCalcStockLocation_StockAnalysisRefresh', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Client
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Client
+CREATE TYPE dbo."usp_getclient_row" AS ("clientid" integer, "clientname" text, "contactcount" integer, "isactive" boolean, "keycontactemail" text, "keycontactname" text, "keycontactphone" text, "mainaddressid" integer, "town" text, "address1" text, "address2" text, "address3" text, "county" text, "postcode" text, "clientref" text, "clientassetmodelcount" integer, "isforeignassetcheckinphotoreq" boolean, "clienttext" text, "clientassettypecount" integer, "hasclientassetimport_torvino" boolean, "hasnoclientassetimport_torvino" boolean, "istorvino" boolean, "clientbadgelabelcount" integer, "foreignassetmodelgroupcount" integer, "clientinvoicelinetypecount" integer, "accountmanageruid" integer, "creditdays" integer, "invoicefootertext" text, "invoicefrequencyid" integer, "statementapprovalfinallimitdays" integer, "statementapprovalwarningdays" integer, "clientinvoicegroupcount" integer, "isinvoicebyinvoicetype" boolean, "hasactiveconfirmedservicecontract" boolean, "isnotowner" boolean, "repatassetmodelgroupcount" integer, "ismixedrepatstockcage" boolean, "hasservicecontract" boolean, "ismanufacturer" boolean, "isunknown" boolean, "isnotownerorinstaller" boolean, "trackingcodeprefix" text, "isporefreq" boolean, "defaultclientinvoicegrouptypeid" integer);
+CREATE FUNCTION dbo."usp_getclient"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientname",
+           (SELECT count(*)::int FROM dbo."contact" x WHERE x."clientid" = t."clientid"),
+           t."isactive",
+           t."keycontactemail",
+           t."keycontactname",
+           t."keycontactphone",
+           t."mainaddressid",
+           t."town",
+           t."address1",
+           t."address2",
+           t."address3",
+           t."county",
+           t."postcode",
+           t."clientref",
+           (SELECT count(*)::int FROM dbo."clientassetmodel" x WHERE x."clientid" = t."clientid"),
+           t."isforeignassetcheckinphotoreq",
+           t."clienttext",
+           (SELECT count(*)::int FROM dbo."clientassettype" x WHERE x."clientid" = t."clientid"),
+           t."hasclientassetimport_torvino",
+           t."hasnoclientassetimport_torvino",
+           t."istorvino",
+           (SELECT count(*)::int FROM dbo."clientbadgelabel" x WHERE x."clientid" = t."clientid"),
+           t."foreignassetmodelgroupcount",
+           (SELECT count(*)::int FROM dbo."clientinvoicelinetype" x WHERE x."clientid" = t."clientid"),
+           t."accountmanageruid",
+           t."creditdays",
+           t."invoicefootertext",
+           t."invoicefrequencyid",
+           t."statementapprovalfinallimitdays",
+           t."statementapprovalwarningdays",
+           (SELECT count(*)::int FROM dbo."clientinvoicegroup" x WHERE x."clientid" = t."clientid"),
+           t."isinvoicebyinvoicetype",
+           t."hasactiveconfirmedservicecontract",
+           t."isnotowner",
+           t."repatassetmodelgroupcount",
+           t."ismixedrepatstockcage",
+           t."hasservicecontract",
+           t."ismanufacturer",
+           t."isunknown",
+           t."isnotownerorinstaller",
+           t."trackingcodeprefix",
+           t."isporefreq",
+           t."defaultclientinvoicegrouptypeid"
+    FROM dbo."client" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."clientid"
+$$;
+
+-- Silos/Client
+CREATE FUNCTION dbo."usp_saveclient"(INOUT "clientid" integer DEFAULT NULL, "clientname" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "mainaddressid" integer DEFAULT NULL, "clientref" text DEFAULT NULL, "isforeignassetcheckinphotoreq" boolean DEFAULT NULL, "clienttext" text DEFAULT NULL, "accountmanageruid" integer DEFAULT NULL, "creditdays" integer DEFAULT NULL, "invoicefootertext" text DEFAULT NULL, "invoicefrequencyid" integer DEFAULT NULL, "statementapprovalfinallimitdays" integer DEFAULT NULL, "statementapprovalwarningdays" integer DEFAULT NULL, "isinvoicebyinvoicetype" boolean DEFAULT NULL, "ismixedrepatstockcage" boolean DEFAULT NULL, "trackingcodeprefix" text DEFAULT NULL, "isporefreq" boolean DEFAULT NULL, "defaultclientinvoicegrouptypeid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."client" AS t ("clientname", "isactive", "mainaddressid", "clientref", "isforeignassetcheckinphotoreq", "clienttext", "accountmanageruid", "creditdays", "invoicefootertext", "invoicefrequencyid", "statementapprovalfinallimitdays", "statementapprovalwarningdays", "isinvoicebyinvoicetype", "ismixedrepatstockcage", "trackingcodeprefix", "isporefreq", "defaultclientinvoicegrouptypeid") VALUES ($2, coalesce($3, false), $4, $5, coalesce($6, false), $7, $8, $9, $10, $11, $12, $13, coalesce($14, false), coalesce($15, false), $16, coalesce($17, false), $18) RETURNING t."clientid" INTO "usp_saveclient"."clientid";
+    ELSE
+        UPDATE dbo."client" AS t SET "clientname" = $2, "isactive" = coalesce($3, false), "mainaddressid" = $4, "clientref" = $5, "isforeignassetcheckinphotoreq" = coalesce($6, false), "clienttext" = $7, "accountmanageruid" = $8, "creditdays" = $9, "invoicefootertext" = $10, "invoicefrequencyid" = $11, "statementapprovalfinallimitdays" = $12, "statementapprovalwarningdays" = $13, "isinvoicebyinvoicetype" = coalesce($14, false), "ismixedrepatstockcage" = coalesce($15, false), "trackingcodeprefix" = $16, "isporefreq" = coalesce($17, false), "defaultclientinvoicegrouptypeid" = $18 WHERE t."clientid" = $1;
+    END IF;
+END $$;
+
+-- Silos/Client
+CREATE FUNCTION dbo."usp_deleteclient"("clientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."client" t WHERE t."clientid" = $1;
+END $$;
+
+-- Silos/Client_DispatchToClientByDispatchLoadID
+CREATE TYPE dbo."usp_getclient_dispatchtoclientbydispatchloadid_row" AS ("dispatchloadid" integer, "dispatchtoclientid" integer, "dispatchtoclientname" text);
+CREATE FUNCTION dbo."usp_getclient_dispatchtoclientbydispatchloadid"("dispatchloadid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_dispatchtoclientbydispatchloadid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchloadid",
+           t."dispatchtoclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid")
+    FROM dbo."client" t
+    ORDER BY t."clientid"
+$$;
+
+-- Silos/Client_ImportCount
+CREATE TYPE dbo."usp_getclient_importcount_row" AS ("clientassetimport_torvino_invalidcount" integer, "clientassetimport_torvino_validcount" integer, "clientid" integer, "clientname" text, "clientsimimeiimport_invalidcount" integer, "clientsimimeiimport_validcount" integer, "foreignassetactionimport_invalidcount" integer, "foreignassetactionimport_validcount" integer, "hasclientassetimport_torvino_invalidimport" boolean, "hasclientassetimport_torvino_validimport" boolean, "hasclientsimimeiimport" boolean, "hasclientsimimeiimport_invalidimport" boolean, "hasclientsimimeiimport_validimport" boolean, "hasforeignassetactionimport_invalidimport" boolean, "hasforeignassetactionimport_validimport" boolean, "hasnoclientassetimport_torvino" boolean, "hasnoclientsimimeiimport" boolean, "hasnoforeignassetactionimport" boolean, "hasnoundorepatassetactionimport" boolean, "hasundorepatassetactionimport_invalidimport" boolean, "hasundorepatassetactionimport_validimport" boolean, "undorepatassetactionimport_invalidcount" integer, "undorepatassetactionimport_validcount" integer, "destructionapprovalimport_invalidcount" integer, "destructionapprovalimport_validcount" integer, "hasdestructionapprovalimport_invalidimport" boolean, "hasdestructionapprovalimport_validimport" boolean, "hasnodestructionapprovalimport" boolean, "hasdestructionapprovalimport" boolean);
+CREATE FUNCTION dbo."usp_getclient_importcount"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_importcount_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientassetimport_torvino_invalidcount",
+           t."clientassetimport_torvino_validcount",
+           t."clientid",
+           t."clientname",
+           t."clientsimimeiimport_invalidcount",
+           t."clientsimimeiimport_validcount",
+           t."foreignassetactionimport_invalidcount",
+           t."foreignassetactionimport_validcount",
+           t."hasclientassetimport_torvino_invalidimport",
+           t."hasclientassetimport_torvino_validimport",
+           t."hasclientsimimeiimport",
+           t."hasclientsimimeiimport_invalidimport",
+           t."hasclientsimimeiimport_validimport",
+           t."hasforeignassetactionimport_invalidimport",
+           t."hasforeignassetactionimport_validimport",
+           t."hasnoclientassetimport_torvino",
+           t."hasnoclientsimimeiimport",
+           t."hasnoforeignassetactionimport",
+           t."hasnoundorepatassetactionimport",
+           t."hasundorepatassetactionimport_invalidimport",
+           t."hasundorepatassetactionimport_validimport",
+           t."undorepatassetactionimport_invalidcount",
+           t."undorepatassetactionimport_validcount",
+           t."destructionapprovalimport_invalidcount",
+           t."destructionapprovalimport_validcount",
+           t."hasdestructionapprovalimport_invalidimport",
+           t."hasdestructionapprovalimport_validimport",
+           t."hasnodestructionapprovalimport",
+           t."hasdestructionapprovalimport"
+    FROM dbo."client" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."clientid"
+$$;
+
+-- Silos/Client_List
+CREATE TYPE dbo."usp_getclient_list_row" AS ("clientid" integer, "clientname" text, "clienttypeid" integer, "isactive" boolean, "keycontactname" text, "isinstaller" boolean, "isowner" boolean, "clientref" text, "hasactiveconfirmedservicecontract" boolean, "ismanufacturer" boolean, "isother" boolean, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getclient_list"("clienttypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "isinstaller" boolean DEFAULT NULL, "isowner" boolean DEFAULT NULL, "hasactiveconfirmedservicecontract" boolean DEFAULT NULL, "ismanufacturer" boolean DEFAULT NULL, "isother" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientname",
+           t."clienttypeid",
+           t."isactive",
+           t."keycontactname",
+           t."isinstaller",
+           t."isowner",
+           t."clientref",
+           t."hasactiveconfirmedservicecontract",
+           t."ismanufacturer",
+           t."isother",
+           t."trafficlightid"
+    FROM dbo."client" t
+    WHERE (NOT coalesce($2, false) OR t."isactive")
+    ORDER BY t."clientid"
+$$;
+
+-- Silos/Client_MergeDuplicate
+CREATE FUNCTION dbo."usp_processclient_mergeduplicate"(INOUT "clientid" integer DEFAULT NULL, "newclientid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."client" AS t ("newclientid") VALUES ($2) RETURNING t."clientid" INTO "usp_processclient_mergeduplicate"."clientid";
+    ELSE
+        UPDATE dbo."client" AS t SET "newclientid" = coalesce($2, t."newclientid") WHERE t."clientid" = $1;
+    END IF;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClient_MergeDuplicate', "usp_processclient_mergeduplicate"."clientid", '@ClientID=' || coalesce($1::text, 'NULL') || ', ' || '@NewClientID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/Client_OwnerInclIndustryList
+CREATE TYPE dbo."usp_getclient_ownerinclindustrylist_row" AS ("clientid" integer, "clientname" text, "isactive" boolean);
+CREATE FUNCTION dbo."usp_getclient_ownerinclindustrylist"("isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_ownerinclindustrylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientname",
+           t."isactive"
+    FROM dbo."client" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+    ORDER BY t."clientid"
+$$;
+
+-- Silos/Client_OwnerList
+CREATE TYPE dbo."usp_getclient_ownerlist_row" AS ("clientid" integer, "clientname" text, "isactive" boolean, "isunknown" boolean, "isnotunknown" boolean, "excludeclientid" integer);
+CREATE FUNCTION dbo."usp_getclient_ownerlist"("isactive" boolean DEFAULT NULL, "isnotunknown" boolean DEFAULT NULL, "excludeclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_ownerlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientname",
+           t."isactive",
+           t."isunknown",
+           t."isnotunknown",
+           t."excludeclientid"
+    FROM dbo."client" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+    ORDER BY t."clientid"
+$$;
+
+-- Silos/Client_Simple
+CREATE TYPE dbo."usp_getclient_simple_row" AS ("clientid" integer, "clientname" text);
+CREATE FUNCTION dbo."usp_getclient_simple"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_simple_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientname"
+    FROM dbo."client" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."clientid"
+$$;
+
+-- Silos/Client_SimpleList
+CREATE TYPE dbo."usp_getclient_simplelist_row" AS ("clientid" integer, "clientname" text, "isactive" boolean, "isnotother" boolean, "hasclientassetimport" boolean, "hasservicecontract" boolean, "hasactiveconfirmedservicecontract" boolean, "ismanufacturer" boolean, "ismixedrepatstockcage" boolean, "hasclientinvoicelinetype" boolean, "defaultclientinvoicegrouptypeid" integer);
+CREATE FUNCTION dbo."usp_getclient_simplelist"("clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "isnotother" boolean DEFAULT NULL, "hasclientassetimport" boolean DEFAULT NULL, "hasservicecontract" boolean DEFAULT NULL, "hasactiveconfirmedservicecontract" boolean DEFAULT NULL, "ismanufacturer" boolean DEFAULT NULL, "ismixedrepatstockcage" boolean DEFAULT NULL, "hasclientinvoicelinetype" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientname",
+           t."isactive",
+           t."isnotother",
+           t."hasclientassetimport",
+           t."hasservicecontract",
+           t."hasactiveconfirmedservicecontract",
+           t."ismanufacturer",
+           t."ismixedrepatstockcage",
+           t."hasclientinvoicelinetype",
+           t."defaultclientinvoicegrouptypeid"
+    FROM dbo."client" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+      AND (NOT coalesce($2, false) OR t."isactive")
+      AND (NOT coalesce($8, false) OR t."ismixedrepatstockcage")
+    ORDER BY t."clientid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientAsset
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientAsset
+CREATE TYPE dbo."usp_getclientasset_row" AS ("addedtext" text, "assetmodelname" text, "assetserialno" text, "assettypename" text, "clientassetid" integer, "clientname" text, "lastupdatedtext" text, "manufacturername" text, "assettypeid" integer, "clientid" integer);
+CREATE FUNCTION dbo."usp_getclientasset"()
+RETURNS SETOF dbo."usp_getclientasset_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientassetid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."lastupdatedtext",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           t."assettypeid",
+           t."clientid"
+    FROM dbo."clientasset" t
+    ORDER BY t."clientassetid"
+$$;
+
+-- Silos/ClientAsset_SummaryList
+CREATE TYPE dbo."usp_getclientasset_summarylist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientassetcount" integer, "clientid" integer, "clientname" text, "manufacturerid" integer, "manufacturername" text);
+CREATE FUNCTION dbo."usp_getclientasset_summarylist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientasset_summarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientassetcount",
+           t."clientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."manufacturerid",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid")
+    FROM dbo."clientasset" t
+    ORDER BY t."clientassetid"
+$$;
+
+-- Silos/ClientAsset_TorviNo_ImportCount
+CREATE TYPE dbo."usp_getclientasset_torvino_importcount_row" AS ("addcount" integer, "deletecount" integer, "updatecount" integer);
+CREATE FUNCTION dbo."usp_getclientasset_torvino_importcount"()
+RETURNS SETOF dbo."usp_getclientasset_torvino_importcount_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addcount",
+           t."deletecount",
+           t."updatecount"
+    FROM dbo."clientasset" t
+    ORDER BY t."clientassetid"
+$$;
+
+-- Silos/ClientAsset_ValbeTro_ImportCount
+CREATE TYPE dbo."usp_getclientasset_valbetro_importcount_row" AS ("addcount" integer, "invalidcount" integer, "updatecount" integer, "deletecount" integer);
+CREATE FUNCTION dbo."usp_getclientasset_valbetro_importcount"()
+RETURNS SETOF dbo."usp_getclientasset_valbetro_importcount_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addcount",
+           t."invalidcount",
+           t."updatecount",
+           t."deletecount"
+    FROM dbo."clientasset" t
+    ORDER BY t."clientassetid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientAssetImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientAssetImport_TorviNo_Commit
+CREATE FUNCTION dbo."usp_processclientassetimport_torvino_commit"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_Commit', NULL, NULL);
+END $$;
+
+-- Silos/ClientAssetImport_TorviNo_Delete
+CREATE FUNCTION dbo."usp_processclientassetimport_torvino_delete"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_Delete', NULL, NULL);
+END $$;
+
+-- Silos/ClientAssetImport_TorviNo_DeleteInvalid
+CREATE FUNCTION dbo."usp_processclientassetimport_torvino_deleteinvalid"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_DeleteInvalid', NULL, NULL);
+END $$;
+
+-- Silos/ClientAssetImport_TorviNo_InvalidImport
+CREATE TYPE dbo."usp_getclientassetimport_torvino_invalidimport_row" AS ("assettype" text, "errormessage" text, "importid" integer, "rowno" integer, "serialnumber" text, "shorterrormessage" text);
+CREATE FUNCTION dbo."usp_getclientassetimport_torvino_invalidimport"()
+RETURNS SETOF dbo."usp_getclientassetimport_torvino_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettype",
+           t."errormessage",
+           t."importid",
+           t."rowno",
+           t."serialnumber",
+           t."shorterrormessage"
+    FROM dbo."clientassetimport" t
+    ORDER BY t."clientassetimportid"
+$$;
+
+-- Silos/ClientAssetImport_TorviNo_ValidImport
+CREATE TYPE dbo."usp_getclientassetimport_torvino_validimport_row" AS ("assettype" text, "importid" integer, "rowno" integer, "serialnumber" text, "isadd" boolean, "isupdate" boolean, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getclientassetimport_torvino_validimport"()
+RETURNS SETOF dbo."usp_getclientassetimport_torvino_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettype",
+           t."importid",
+           t."rowno",
+           t."serialnumber",
+           t."isadd",
+           t."isupdate",
+           t."trafficlightid"
+    FROM dbo."clientassetimport" t
+    ORDER BY t."clientassetimportid"
+$$;
+
+-- Silos/ClientAssetImport_TorviNo_Validate
+CREATE FUNCTION dbo."usp_processclientassetimport_torvino_validate"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_Validate', NULL, NULL);
+END $$;
+
+-- Silos/ClientAssetImport_ValbeTro_Commit
+CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_commit"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_ValbeTro_Commit', NULL, NULL);
+END $$;
+
+-- Silos/ClientAssetImport_ValbeTro_Delete
+CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_delete"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_ValbeTro_Delete', NULL, NULL);
+END $$;
+
+-- Silos/ClientAssetImport_ValbeTro_Validate
+CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_validate"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_ValbeTro_Validate', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientAssetModel
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientAssetModel
+CREATE TYPE dbo."usp_getclientassetmodel_row" AS ("assetmodelid" integer, "clientassetmodelid" integer, "clientid" integer, "maxassetperstocklayer" integer, "assettypeid" integer, "lastupdatedtext" text);
+CREATE FUNCTION dbo."usp_getclientassetmodel"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientassetmodel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."clientassetmodelid",
+           t."clientid",
+           t."maxassetperstocklayer",
+           t."assettypeid",
+           t."lastupdatedtext"
+    FROM dbo."clientassetmodel" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."clientassetmodelid"
+$$;
+
+-- Silos/ClientAssetModel
+CREATE FUNCTION dbo."usp_saveclientassetmodel"("assetmodelid" integer DEFAULT NULL, INOUT "clientassetmodelid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "maxassetperstocklayer" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."clientassetmodel" AS t ("assetmodelid", "clientid", "maxassetperstocklayer") VALUES ($1, $3, $4) RETURNING t."clientassetmodelid" INTO "usp_saveclientassetmodel"."clientassetmodelid";
+    ELSE
+        UPDATE dbo."clientassetmodel" AS t SET "assetmodelid" = $1, "clientid" = $3, "maxassetperstocklayer" = $4 WHERE t."clientassetmodelid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ClientAssetModel
+CREATE FUNCTION dbo."usp_deleteclientassetmodel"("clientassetmodelid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientassetmodel" t WHERE t."clientassetmodelid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientAssetType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientAssetType
+CREATE FUNCTION dbo."usp_processclientassettype"("assettypeid" integer DEFAULT NULL, "clientassettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."clientassettype" AS t SET "assettypeid" = coalesce($1, t."assettypeid"), "clientid" = coalesce($3, t."clientid"), "isselected" = coalesce($4, false) WHERE t."clientassettypeid" = $2;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetType', "usp_processclientassettype"."clientassettypeid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientAssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@ClientID=' || coalesce($3::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($4::text, 'NULL'));
+END $$;
+
+-- Silos/ClientAssetType_List
+CREATE TYPE dbo."usp_getclientassettype_list_row" AS ("assettypeid" integer, "assettypename" text, "clientassettypeid" integer, "clientid" integer, "lastupdatedtext" text, "isselected" boolean);
+CREATE FUNCTION dbo."usp_getclientassettype_list"()
+RETURNS SETOF dbo."usp_getclientassettype_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientassettypeid",
+           t."clientid",
+           t."lastupdatedtext",
+           t."isselected"
+    FROM dbo."clientassettype" t
+    ORDER BY t."clientassettypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientBadgeLabel
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientBadgeLabel
+CREATE TYPE dbo."usp_getclientbadgelabel_row" AS ("badgelabelclientid" integer, "clientbadgelabelid" integer, "clientid" integer);
+CREATE FUNCTION dbo."usp_getclientbadgelabel"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientbadgelabel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."badgelabelclientid",
+           t."clientbadgelabelid",
+           t."clientid"
+    FROM dbo."clientbadgelabel" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."clientbadgelabelid"
+$$;
+
+-- Silos/ClientBadgeLabel
+CREATE FUNCTION dbo."usp_saveclientbadgelabel"("badgelabelclientid" integer DEFAULT NULL, INOUT "clientbadgelabelid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."clientbadgelabel" AS t ("badgelabelclientid", "clientid") VALUES ($1, $3) RETURNING t."clientbadgelabelid" INTO "usp_saveclientbadgelabel"."clientbadgelabelid";
+    ELSE
+        UPDATE dbo."clientbadgelabel" AS t SET "badgelabelclientid" = $1, "clientid" = $3 WHERE t."clientbadgelabelid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ClientBadgeLabel
+CREATE FUNCTION dbo."usp_deleteclientbadgelabel"("clientbadgelabelid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientbadgelabel" t WHERE t."clientbadgelabelid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoice
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoice
+CREATE TYPE dbo."usp_getclientinvoice_row" AS ("clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "clientporef" text, "fromdate" date, "fulladdress" text, "invoicedate" date, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypename" text, "salesorderid" integer, "salesorderno" integer, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer, "clientinvoicegroupname" text, "vatrate" numeric, "isinvoicegroup" boolean, "isseparate" boolean, "invoiceref" text, "totalpriceexcvat" numeric, "totalpriceincvat" numeric, "totalpricevat" numeric, "lastupdatedtext" text, "clientinvoicecreditlinecount" integer, "clientinvoicedebitlinecount" integer, "clientinvoicefilecount" integer, "clientinvoicequerycount" integer, "iscomplete" boolean, "ismanual" boolean, "ismanufacturerclient" boolean, "isnotmanual" boolean, "sageinvoiceno" text, "isstatementapprovalexceeded" boolean, "isstatementapprovalwarning" boolean, "isstatementconfirmed" boolean, "isstatementconfirmedpendingfile" boolean, "isstatementopenquery" boolean, "isstatementpending" boolean, "isstatementpendingmissingprices" boolean, "invoicesenttext" text, "statementapprovedtext" text, "statementconfirmedtext" text, "invoiceduedate" date, "clientinvoicesummarylinecount" integer, "clientinvoiceemailcount" integer, "hasclientinvoiceemail" boolean, "clientinvoicefootertext" text, "isinvoice" boolean, "hasclientinvoicecreditline" boolean, "hasclientinvoicedebitline" boolean, "clientinvoicenominalbreakdowncount" integer, "isaccruetoactivitydates" boolean, "isinvoiceconfirmed" boolean, "clientinvoicejournalcount" integer, "isinvoicesent" boolean, "approvalmethodname" text, "approvalnotes" text, "approvalmethodid" integer, "statementapprovedbycontactid" integer, "statementapprovedcontactname" text, "statementcancelledtext" text, "isstatementcancelled" boolean);
+CREATE FUNCTION dbo."usp_getclientinvoice"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoice_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientinvoicegroupid",
+           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
+           t."clientinvoiceid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."clientporef",
+           t."fromdate",
+           t."fulladdress",
+           t."invoicedate",
+           t."invoicefrequencyname",
+           t."invoicestatusname",
+           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
+           t."salesorderid",
+           t."salesorderno",
+           t."statementdate",
+           t."statementversionno",
+           t."todate",
+           t."trafficlightid",
+           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
+           t."vatrate",
+           t."isinvoicegroup",
+           t."isseparate",
+           t."invoiceref",
+           t."totalpriceexcvat",
+           t."totalpriceincvat",
+           t."totalpricevat",
+           t."lastupdatedtext",
+           (SELECT count(*)::int FROM dbo."clientinvoicecreditline" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
+           (SELECT count(*)::int FROM dbo."clientinvoicedebitline" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
+           (SELECT count(*)::int FROM dbo."clientinvoicefile" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
+           (SELECT count(*)::int FROM dbo."clientinvoicequery" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
+           t."iscomplete",
+           t."ismanual",
+           t."ismanufacturerclient",
+           t."isnotmanual",
+           t."sageinvoiceno",
+           t."isstatementapprovalexceeded",
+           t."isstatementapprovalwarning",
+           t."isstatementconfirmed",
+           t."isstatementconfirmedpendingfile",
+           t."isstatementopenquery",
+           t."isstatementpending",
+           t."isstatementpendingmissingprices",
+           t."invoicesenttext",
+           t."statementapprovedtext",
+           t."statementconfirmedtext",
+           t."invoiceduedate",
+           (SELECT count(*)::int FROM dbo."clientinvoicesummaryline" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
+           (SELECT count(*)::int FROM dbo."clientinvoiceemail" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
+           t."hasclientinvoiceemail",
+           t."clientinvoicefootertext",
+           t."isinvoice",
+           t."hasclientinvoicecreditline",
+           t."hasclientinvoicedebitline",
+           (SELECT count(*)::int FROM dbo."clientinvoicenominalbreakdown" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
+           t."isaccruetoactivitydates",
+           t."isinvoiceconfirmed",
+           (SELECT count(*)::int FROM dbo."clientinvoicejournal" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
+           t."isinvoicesent",
+           (SELECT x."approvalmethodname" FROM dbo."approvalmethod" x WHERE x."approvalmethodid" = t."approvalmethodid"),
+           t."approvalnotes",
+           t."approvalmethodid",
+           t."statementapprovedbycontactid",
+           t."statementapprovedcontactname",
+           t."statementcancelledtext",
+           t."isstatementcancelled"
+    FROM dbo."clientinvoice" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoiceid"
+$$;
+
+-- Silos/ClientInvoice
+CREATE FUNCTION dbo."usp_saveclientinvoice"(INOUT "clientinvoiceid" integer DEFAULT NULL, "clientporef" text DEFAULT NULL, "sageinvoiceno" text DEFAULT NULL, "isaccruetoactivitydates" boolean DEFAULT NULL, "clientid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."clientinvoice" AS t ("clientporef", "sageinvoiceno", "isaccruetoactivitydates", "clientid", "webuid") VALUES ($2, $3, coalesce($4, false), $5, $6) RETURNING t."clientinvoiceid" INTO "usp_saveclientinvoice"."clientinvoiceid";
+    ELSE
+        UPDATE dbo."clientinvoice" AS t SET "clientporef" = $2, "sageinvoiceno" = $3, "isaccruetoactivitydates" = coalesce($4, false), "clientid" = $5, "webuid" = $6 WHERE t."clientinvoiceid" = $1;
+    END IF;
+END $$;
+
+-- Silos/ClientInvoice
+CREATE FUNCTION dbo."usp_deleteclientinvoice"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientinvoice" t WHERE t."clientinvoiceid" = $1;
+END $$;
+
+-- Silos/ClientInvoice_AddInvoiceGroup
+CREATE FUNCTION dbo."usp_processclientinvoice_addinvoicegroup"(INOUT "clientinvoicecount" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."clientinvoice" AS t ("clientinvoicegroupid") VALUES ($2);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_AddInvoiceGroup', NULL, '@ClientInvoiceCount=' || coalesce($1::text, 'NULL') || ', ' || '@ClientInvoiceGroupID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoice_AddManual
+CREATE FUNCTION dbo."usp_processclientinvoice_addmanual"("clientid" integer DEFAULT NULL, INOUT "clientinvoiceid" integer DEFAULT NULL, "clientporef" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."clientinvoice" AS t ("clientid", "clientporef") VALUES ($1, $3) RETURNING t."clientinvoiceid" INTO "usp_processclientinvoice_addmanual"."clientinvoiceid";
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_AddManual', "usp_processclientinvoice_addmanual"."clientinvoiceid", '@ClientID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientInvoiceID=' || coalesce($2::text, 'NULL') || ', ' || '@ClientPORef=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoice_AddSeparate
+CREATE FUNCTION dbo."usp_processclientinvoice_addseparate"("salesorderid" integer DEFAULT NULL, INOUT "clientinvoicecount" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."clientinvoice" AS t ("salesorderid") VALUES ($1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_AddSeparate', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientInvoiceCount=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoice_CalcTotals
+CREATE FUNCTION dbo."usp_processclientinvoice_calctotals"("clientinvoiceid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL, "isovernight" boolean DEFAULT NULL, "webuid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."clientinvoice" AS t SET "webuid" = coalesce($4, t."webuid") WHERE t."clientinvoiceid" = $1;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_CalcTotals', "usp_processclientinvoice_calctotals"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($2::text, 'NULL') || ', ' || '@IsOvernight=' || coalesce($3::text, 'NULL') || ', ' || '@WebUID=' || coalesce($4::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoice_EmailList
+CREATE TYPE dbo."usp_getclientinvoice_emaillist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "invoiceref" text, "isemailinvoice" boolean);
+CREATE FUNCTION dbo."usp_getclientinvoice_emaillist"()
+RETURNS SETOF dbo."usp_getclientinvoice_emaillist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientinvoiceid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."invoiceref",
+           t."isemailinvoice"
+    FROM dbo."clientinvoice" t
+    ORDER BY t."clientinvoiceid"
+$$;
+
+-- Silos/ClientInvoice_InvoiceCancelled
+CREATE FUNCTION dbo."usp_processclientinvoice_invoicecancelled"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_InvoiceCancelled', "usp_processclientinvoice_invoicecancelled"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoice_InvoiceConfirmed
+CREATE FUNCTION dbo."usp_processclientinvoice_invoiceconfirmed"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_InvoiceConfirmed', "usp_processclientinvoice_invoiceconfirmed"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoice_InvoiceSent
+CREATE FUNCTION dbo."usp_processclientinvoice_invoicesent"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_InvoiceSent', "usp_processclientinvoice_invoicesent"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoice_InvoiceWebList
+CREATE TYPE dbo."usp_getclientinvoice_invoiceweblist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "invoicedate" date, "invoicefrequencyname" text, "invoiceref" text, "invoicetypeid" integer, "invoicetypename" text, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getclientinvoice_invoiceweblist"("invoicedatefrom" date DEFAULT NULL, "invoicedateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoice_invoiceweblist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientinvoiceid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."invoicedate",
+           t."invoicefrequencyname",
+           t."invoiceref",
+           t."invoicetypeid",
+           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
+           t."trafficlightid"
+    FROM dbo."clientinvoice" t
+    WHERE ($3 IS NULL OR t."clientid" = $3)
+    ORDER BY t."clientinvoiceid"
+$$;
+
+-- Silos/ClientInvoice_List
+CREATE TYPE dbo."usp_getclientinvoice_list_row" AS ("clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "fromdate" date, "invoicedate" date, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypeid" integer, "invoicetypename" text, "salesorderid" integer, "salesorderno" integer, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer, "clientinvoicegroupname" text, "invoiceref" text, "hasassetactivity" boolean, "hasassetstorage" boolean, "hascostplustransport" boolean, "hasmonthlyfee" boolean, "haspalletstorage" boolean, "accountmanageremailaddress" text, "accountmanageruserdisplayname" text, "hastonnedestroyed" boolean, "filterinvoicestatusid" integer, "totalpriceexcvat" numeric, "isemailinvoice" boolean);
+CREATE FUNCTION dbo."usp_getclientinvoice_list"("invoicedatefrom" date DEFAULT NULL, "invoicedateto" date DEFAULT NULL, "statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "invoiceref" text DEFAULT NULL, "filterinvoicestatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientinvoicegroupid",
+           t."clientinvoicegrouptypeid",
+           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
+           t."clientinvoiceid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."fromdate",
+           t."invoicedate",
+           t."invoicefrequencyname",
+           t."invoicestatusname",
+           t."invoicetypeid",
+           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
+           t."salesorderid",
+           t."salesorderno",
+           t."statementdate",
+           t."statementversionno",
+           t."todate",
+           t."trafficlightid",
+           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
+           t."invoiceref",
+           t."hasassetactivity",
+           t."hasassetstorage",
+           t."hascostplustransport",
+           t."hasmonthlyfee",
+           t."haspalletstorage",
+           t."accountmanageremailaddress",
+           t."accountmanageruserdisplayname",
+           t."hastonnedestroyed",
+           t."filterinvoicestatusid",
+           t."totalpriceexcvat",
+           t."isemailinvoice"
+    FROM dbo."clientinvoice" t
+    WHERE ($5 IS NULL OR t."clientid" = $5)
+      AND ($6 IS NULL OR t."clientinvoicegroupid" = $6)
+      AND ($9 IS NULL OR t."salesorderid" = $9)
+    ORDER BY t."clientinvoiceid"
+$$;
+
+-- Silos/ClientInvoice_Refresh
+CREATE FUNCTION dbo."usp_processclientinvoice_refresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_Refresh', NULL, NULL);
+END $$;
+
+-- Silos/ClientInvoice_Search
+CREATE TYPE dbo."usp_getclientinvoice_search_row" AS ("clientid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypename" text, "salesorderno" integer, "statementversionno" integer, "trafficlightid" integer, "invoiceref" text);
+CREATE FUNCTION dbo."usp_getclientinvoice_search"("dbsearchtext" text DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoice_search_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
+           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
+           t."clientinvoiceid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."invoicefrequencyname",
+           t."invoicestatusname",
+           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
+           t."salesorderno",
+           t."statementversionno",
+           t."trafficlightid",
+           t."invoiceref"
+    FROM dbo."clientinvoice" t
+    WHERE ($2 IS NULL OR t."clientid" = $2)
+      AND ($3 IS NULL OR t."clientinvoiceid" = $3)
+    ORDER BY t."clientinvoiceid"
+$$;
+
+-- Silos/ClientInvoice_StatementApproved
+CREATE FUNCTION dbo."usp_processclientinvoice_statementapproved"(INOUT "clientinvoiceid" integer DEFAULT NULL, "approvalmethodid" integer DEFAULT NULL, "approvalnotes" text DEFAULT NULL, "statementapprovedbycontactid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."clientinvoice" AS t ("approvalmethodid", "approvalnotes", "statementapprovedbycontactid", "webuid") VALUES ($2, $3, $4, $5) RETURNING t."clientinvoiceid" INTO "usp_processclientinvoice_statementapproved"."clientinvoiceid";
+    ELSE
+        UPDATE dbo."clientinvoice" AS t SET "approvalmethodid" = coalesce($2, t."approvalmethodid"), "approvalnotes" = coalesce($3, t."approvalnotes"), "statementapprovedbycontactid" = coalesce($4, t."statementapprovedbycontactid"), "webuid" = coalesce($5, t."webuid") WHERE t."clientinvoiceid" = $1;
+    END IF;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_StatementApproved', "usp_processclientinvoice_statementapproved"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL') || ', ' || '@ApprovalMethodID=' || coalesce($2::text, 'NULL') || ', ' || '@ApprovalNotes=' || coalesce($3::text, 'NULL') || ', ' || '@StatementApprovedByContactID=' || coalesce($4::text, 'NULL') || ', ' || '@WebUID=' || coalesce($5::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoice_StatementCancelled
+CREATE FUNCTION dbo."usp_processclientinvoice_statementcancelled"(INOUT "clientinvoiceid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_StatementCancelled', "usp_processclientinvoice_statementcancelled"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoice_StatementConfirmed
+CREATE FUNCTION dbo."usp_processclientinvoice_statementconfirmed"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_StatementConfirmed', "usp_processclientinvoice_statementconfirmed"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoice_StatementWebList
+CREATE TYPE dbo."usp_getclientinvoice_statementweblist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "fromdate" date, "invoicefrequencyname" text, "invoiceref" text, "invoicestatusid" integer, "invoicestatusname" text, "invoicetypeid" integer, "invoicetypename" text, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getclientinvoice_statementweblist"("statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "invoicestatusid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoice_statementweblist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientinvoiceid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."fromdate",
+           t."invoicefrequencyname",
+           t."invoiceref",
+           t."invoicestatusid",
+           t."invoicestatusname",
+           t."invoicetypeid",
+           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
+           t."statementdate",
+           t."statementversionno",
+           t."todate",
+           t."trafficlightid"
+    FROM dbo."clientinvoice" t
+    WHERE ($3 IS NULL OR t."clientid" = $3)
+    ORDER BY t."clientinvoiceid"
+$$;
+
+-- Silos/ClientInvoice_Web
+CREATE TYPE dbo."usp_getclientinvoice_web_row" AS ("approvalmethodname" text, "approvalnotes" text, "clientid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientinvoicequerycount" integer, "clientname" text, "clientporef" text, "clientvisibleclientinvoicefilecount" integer, "fromdate" date, "fulladdress" text, "invoicedate" date, "invoiceduedate" date, "invoicefrequencyname" text, "invoiceref" text, "invoicesenttext" text, "invoicestatusname" text, "invoicetypename" text, "isaccruetoactivitydates" boolean, "iscomplete" boolean, "isinvoiceconfirmed" boolean, "isstatementconfirmedpendingfile" boolean, "isstatementopenquery" boolean, "isstatementpending" boolean, "isstatementpendingmissingprices" boolean, "sageinvoiceno" text, "salesorderno" integer, "statementapprovedcontactname" text, "statementapprovedtext" text, "statementconfirmedtext" text, "statementdate" date, "statementversionno" integer, "todate" date, "totalpriceexcvat" numeric, "totalpriceincvat" numeric, "totalpricevat" numeric, "trafficlightid" integer, "vatrate" numeric);
+CREATE FUNCTION dbo."usp_getclientinvoice_web"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoice_web_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."approvalmethodname" FROM dbo."approvalmethod" x WHERE x."approvalmethodid" = t."approvalmethodid"),
+           t."approvalnotes",
+           t."clientid",
+           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
+           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
+           t."clientinvoiceid",
+           (SELECT count(*)::int FROM dbo."clientinvoicequery" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."clientporef",
+           t."clientvisibleclientinvoicefilecount",
+           t."fromdate",
+           t."fulladdress",
+           t."invoicedate",
+           t."invoiceduedate",
+           t."invoicefrequencyname",
+           t."invoiceref",
+           t."invoicesenttext",
+           t."invoicestatusname",
+           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
+           t."isaccruetoactivitydates",
+           t."iscomplete",
+           t."isinvoiceconfirmed",
+           t."isstatementconfirmedpendingfile",
+           t."isstatementopenquery",
+           t."isstatementpending",
+           t."isstatementpendingmissingprices",
+           t."sageinvoiceno",
+           t."salesorderno",
+           t."statementapprovedcontactname",
+           t."statementapprovedtext",
+           t."statementconfirmedtext",
+           t."statementdate",
+           t."statementversionno",
+           t."todate",
+           t."totalpriceexcvat",
+           t."totalpriceincvat",
+           t."totalpricevat",
+           t."trafficlightid",
+           t."vatrate"
+    FROM dbo."clientinvoice" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoiceid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceCreditLine
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceCreditLine
+CREATE TYPE dbo."usp_getclientinvoicecreditline_row" AS ("clientinvoicecreditlineid" integer, "clientinvoiceid" integer, "description" text, "itemprice" numeric, "itemqty" integer, "ncrref" text, "debitcreditinvoicelinetypeid" integer, "isncrrefreq" boolean, "relatedclientinvoicesummarylineid" integer, "isfutureversion" boolean, "ismanual" boolean, "clientid" integer);
+CREATE FUNCTION dbo."usp_getclientinvoicecreditline"("clientinvoicecreditlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicecreditline_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoicecreditlineid",
+           t."clientinvoiceid",
+           t."description",
+           t."itemprice",
+           t."itemqty",
+           t."ncrref",
+           t."debitcreditinvoicelinetypeid",
+           t."isncrrefreq",
+           t."relatedclientinvoicesummarylineid",
+           t."isfutureversion",
+           t."ismanual",
+           t."clientid"
+    FROM dbo."clientinvoicecreditline" t
+    WHERE ($1 IS NULL OR t."clientinvoicecreditlineid" = $1)
+    ORDER BY t."clientinvoicecreditlineid"
+$$;
+
+-- Silos/ClientInvoiceCreditLine
+CREATE FUNCTION dbo."usp_saveclientinvoicecreditline"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."clientinvoicecreditline" DEFAULT VALUES;
+END $$;
+
+-- Silos/ClientInvoiceCreditLine
+CREATE FUNCTION dbo."usp_deleteclientinvoicecreditline"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    NULL;  -- nothing the tables hold matches its parameters
+END $$;
+
+-- Silos/ClientInvoiceCreditLine_List
+CREATE TYPE dbo."usp_getclientinvoicecreditline_list_row" AS ("clientinvoicecreditlineid" integer, "clientinvoiceid" integer, "invoicelineno" text, "itemprice" numeric, "itemqty" integer, "linepriceexcvat" numeric, "ncrref" text, "linetypename" text, "shortdescription" text, "statementversionno" integer, "trafficlightid" integer, "relatedclientinvoicesummarylineno" text, "isfutureversion" boolean, "clientid" integer);
+CREATE FUNCTION dbo."usp_getclientinvoicecreditline_list"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicecreditline_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoicecreditlineid",
+           t."clientinvoiceid",
+           t."invoicelineno",
+           t."itemprice",
+           t."itemqty",
+           t."linepriceexcvat",
+           t."ncrref",
+           t."linetypename",
+           t."shortdescription",
+           t."statementversionno",
+           t."trafficlightid",
+           t."relatedclientinvoicesummarylineno",
+           t."isfutureversion",
+           t."clientid"
+    FROM dbo."clientinvoicecreditline" t
+    ORDER BY t."clientinvoicecreditlineid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceDebitLine
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceDebitLine
+CREATE TYPE dbo."usp_getclientinvoicedebitline_row" AS ("clientinvoicedebitlineid" integer, "clientinvoiceid" integer, "description" text, "itemprice" numeric, "itemqty" integer, "debitcreditinvoicelinetypeid" integer, "isfutureversion" boolean, "clientid" integer, "ismanual" boolean);
+CREATE FUNCTION dbo."usp_getclientinvoicedebitline"("clientinvoicedebitlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicedebitline_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoicedebitlineid",
+           t."clientinvoiceid",
+           t."description",
+           t."itemprice",
+           t."itemqty",
+           t."debitcreditinvoicelinetypeid",
+           t."isfutureversion",
+           t."clientid",
+           t."ismanual"
+    FROM dbo."clientinvoicedebitline" t
+    WHERE ($1 IS NULL OR t."clientinvoicedebitlineid" = $1)
+    ORDER BY t."clientinvoicedebitlineid"
+$$;
+
+-- Silos/ClientInvoiceDebitLine
+CREATE FUNCTION dbo."usp_saveclientinvoicedebitline"(INOUT "clientinvoicedebitlineid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "description" text DEFAULT NULL, "itemprice" numeric DEFAULT NULL, "itemqty" integer DEFAULT NULL, "debitcreditinvoicelinetypeid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."clientinvoicedebitline" AS t ("clientinvoiceid", "description", "itemprice", "itemqty", "debitcreditinvoicelinetypeid") VALUES ($2, $3, $4, $5, $6) RETURNING t."clientinvoicedebitlineid" INTO "usp_saveclientinvoicedebitline"."clientinvoicedebitlineid";
+    ELSE
+        UPDATE dbo."clientinvoicedebitline" AS t SET "clientinvoiceid" = $2, "description" = $3, "itemprice" = $4, "itemqty" = $5, "debitcreditinvoicelinetypeid" = $6 WHERE t."clientinvoicedebitlineid" = $1;
+    END IF;
+END $$;
+
+-- Silos/ClientInvoiceDebitLine
+CREATE FUNCTION dbo."usp_deleteclientinvoicedebitline"("clientinvoicedebitlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientinvoicedebitline" t WHERE t."clientinvoicedebitlineid" = $1;
+END $$;
+
+-- Silos/ClientInvoiceDebitLine_List
+CREATE TYPE dbo."usp_getclientinvoicedebitline_list_row" AS ("clientinvoicedebitlineid" integer, "clientinvoiceid" integer, "invoicelineno" text, "itemprice" numeric, "itemqty" integer, "linepriceexcvat" numeric, "linetypename" text, "shortdescription" text, "statementversionno" integer, "trafficlightid" integer, "isfutureversion" boolean, "clientid" integer);
+CREATE FUNCTION dbo."usp_getclientinvoicedebitline_list"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicedebitline_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoicedebitlineid",
+           t."clientinvoiceid",
+           t."invoicelineno",
+           t."itemprice",
+           t."itemqty",
+           t."linepriceexcvat",
+           t."linetypename",
+           t."shortdescription",
+           t."statementversionno",
+           t."trafficlightid",
+           t."isfutureversion",
+           t."clientid"
+    FROM dbo."clientinvoicedebitline" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicedebitlineid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceEmail
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceEmail
+CREATE TYPE dbo."usp_getclientinvoiceemail_row" AS ("clientinvoiceemailid" integer, "clientinvoiceemailtypename" text, "clientinvoiceid" integer, "senttext" text, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getclientinvoiceemail"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceemail_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceemailid",
+           t."clientinvoiceemailtypename",
+           t."clientinvoiceid",
+           t."senttext",
+           t."trafficlightid"
+    FROM dbo."clientinvoiceemail" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoiceemailid"
+$$;
+
+-- Silos/ClientInvoiceEmail
+CREATE FUNCTION dbo."usp_saveclientinvoiceemail"(INOUT "clientinvoiceemailid" integer DEFAULT NULL, "clientinvoiceemailtypeid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."clientinvoiceemail" AS t ("clientinvoiceemailtypeid", "clientinvoiceid") VALUES ($2, $3) RETURNING t."clientinvoiceemailid" INTO "usp_saveclientinvoiceemail"."clientinvoiceemailid";
+    ELSE
+        UPDATE dbo."clientinvoiceemail" AS t SET "clientinvoiceemailtypeid" = $2, "clientinvoiceid" = $3 WHERE t."clientinvoiceemailid" = $1;
+    END IF;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceFile
+CREATE TYPE dbo."usp_getclientinvoicefile_row" AS ("clientid" integer, "clientinvoicefileid" integer, "clientinvoiceid" integer, "filerefid" integer, "isclientinvoicedocument" boolean, "isclientvisible" boolean, "isinvoice" boolean, "isstatement" boolean, "lastupdatedtext" text, "filesubtypename" text, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getclientinvoicefile"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicefile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientinvoicefileid",
+           t."clientinvoiceid",
+           t."filerefid",
+           t."isclientinvoicedocument",
+           t."isclientvisible",
+           t."isinvoice",
+           t."isstatement",
+           t."lastupdatedtext",
+           t."filesubtypename",
+           t."filereffullname"
+    FROM dbo."clientinvoicefile" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicefileid"
+$$;
+
+-- Silos/ClientInvoiceFile
+CREATE FUNCTION dbo."usp_saveclientinvoicefile"(INOUT "clientinvoicefileid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL, "isclientvisible" boolean DEFAULT NULL, "isinvoice" boolean DEFAULT NULL, "isstatement" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."clientinvoicefile" AS t ("clientinvoiceid", "filerefid", "isclientvisible", "isinvoice", "isstatement") VALUES ($2, $3, coalesce($4, false), coalesce($5, false), coalesce($6, false)) RETURNING t."clientinvoicefileid" INTO "usp_saveclientinvoicefile"."clientinvoicefileid";
+    ELSE
+        UPDATE dbo."clientinvoicefile" AS t SET "clientinvoiceid" = $2, "filerefid" = $3, "isclientvisible" = coalesce($4, false), "isinvoice" = coalesce($5, false), "isstatement" = coalesce($6, false) WHERE t."clientinvoicefileid" = $1;
+    END IF;
+END $$;
+
+-- Silos/ClientInvoiceFile
+CREATE FUNCTION dbo."usp_deleteclientinvoicefile"("clientinvoicefileid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientinvoicefile" t WHERE t."clientinvoicefileid" = $1;
+END $$;
+
+-- Silos/ClientInvoiceFile_List
+CREATE TYPE dbo."usp_getclientinvoicefile_list_row" AS ("clientid" integer, "clientinvoicefileid" integer, "clientinvoiceid" integer, "filerefid" integer, "filerefname" text, "lastupdatedtext" text);
+CREATE FUNCTION dbo."usp_getclientinvoicefile_list"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicefile_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientinvoicefileid",
+           t."clientinvoiceid",
+           t."filerefid",
+           t."filerefname",
+           t."lastupdatedtext"
+    FROM dbo."clientinvoicefile" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicefileid"
+$$;
+
+-- Silos/ClientInvoiceFile_WebList
+CREATE TYPE dbo."usp_getclientinvoicefile_weblist_row" AS ("clientid" integer, "clientinvoicefileid" integer, "clientinvoiceid" integer, "filerefid" integer, "lastupdatedtext" text, "filesubtypename" text, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getclientinvoicefile_weblist"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicefile_weblist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientinvoicefileid",
+           t."clientinvoiceid",
+           t."filerefid",
+           t."lastupdatedtext",
+           t."filesubtypename",
+           t."filereffullname"
+    FROM dbo."clientinvoicefile" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicefileid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceGroup
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceGroup
+CREATE TYPE dbo."usp_getclientinvoicegroup_row" AS ("clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "description" text, "isactive" boolean, "lastupdatedtext" text, "salesordercount" integer, "clientname" text);
+CREATE FUNCTION dbo."usp_getclientinvoicegroup"("clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicegroup_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientinvoicegroupid",
+           t."clientinvoicegroupname",
+           t."description",
+           t."isactive",
+           t."lastupdatedtext",
+           (SELECT count(*)::int FROM dbo."salesorder" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid")
+    FROM dbo."clientinvoicegroup" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+      AND (NOT coalesce($2, false) OR t."isactive")
+    ORDER BY t."clientinvoicegroupid"
+$$;
+
+-- Silos/ClientInvoiceGroup
+CREATE FUNCTION dbo."usp_saveclientinvoicegroup"("clientid" integer DEFAULT NULL, INOUT "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegroupname" text DEFAULT NULL, "description" text DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."clientinvoicegroup" AS t ("clientid", "clientinvoicegroupname", "description", "isactive") VALUES ($1, $3, $4, coalesce($5, false)) RETURNING t."clientinvoicegroupid" INTO "usp_saveclientinvoicegroup"."clientinvoicegroupid";
+    ELSE
+        UPDATE dbo."clientinvoicegroup" AS t SET "clientid" = $1, "clientinvoicegroupname" = $3, "description" = $4, "isactive" = coalesce($5, false) WHERE t."clientinvoicegroupid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ClientInvoiceGroup
+CREATE FUNCTION dbo."usp_deleteclientinvoicegroup"("clientinvoicegroupid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientinvoicegroup" t WHERE t."clientinvoicegroupid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceGroupType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceGroupType
+CREATE TYPE dbo."usp_getclientinvoicegrouptype_row" AS ("clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "isinvoicegroup" boolean, "isuseroption" boolean);
+CREATE FUNCTION dbo."usp_getclientinvoicegrouptype"("clientinvoicegrouptypeid" integer DEFAULT NULL, "isuseroption" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicegrouptype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoicegrouptypeid",
+           t."clientinvoicegrouptypename",
+           t."isinvoicegroup",
+           t."isuseroption"
+    FROM dbo."clientinvoicegrouptype" t
+    WHERE ($1 IS NULL OR t."clientinvoicegrouptypeid" = $1)
+    ORDER BY t."clientinvoicegrouptypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceJournal
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceJournal
+CREATE TYPE dbo."usp_getclientinvoicejournal_row" AS ("clientinvoiceid" integer, "clientinvoicejournalid" integer, "creditamtexcvat" numeric, "debitamtexcvat" numeric, "journaldate" date, "nominalfullname" text);
+CREATE FUNCTION dbo."usp_getclientinvoicejournal"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicejournal_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceid",
+           t."clientinvoicejournalid",
+           t."creditamtexcvat",
+           t."debitamtexcvat",
+           t."journaldate",
+           t."nominalfullname"
+    FROM dbo."clientinvoicejournal" t
+    ORDER BY t."clientinvoicejournalid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceLine
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceLine
+CREATE TYPE dbo."usp_getclientinvoiceline_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoicelineid" integer, "clientname" text, "clientpriceid" integer, "clientpriceref" text, "compositeenddate" date, "compositestartdate" date, "dispatchloadid" integer, "dispatchorderno" integer, "failurecode" text, "fromdate" date, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "noofdays" integer, "processeddate" date, "processeddatetime" timestamp, "salesorderid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemname" text, "smartmetergroupid" integer, "smartmetergroupname" text, "todate" date, "trafficlightid" integer, "certificateno" integer, "dispatchloadno" integer, "stocklocationname" text, "isassetactivity" boolean, "isassetstorage" boolean, "isallresortandpalletisation" boolean, "clientinvoiceid" integer, "destructioncertificateid" integer, "stocktakeref" text, "hasclientinvoiceid" integer, "istransportinboundcostplusbasis" boolean, "istransportoutboundcostplusbasis" boolean, "invoiceref" text, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text, "istonnedestroyed" boolean, "hasclientprice" boolean, "hasnoclientprice" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text);
+CREATE FUNCTION dbo."usp_getclientinvoiceline"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "processeddate" date DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "certificateno" integer DEFAULT NULL, "dispatchloadno" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL, "hasclientprice" boolean DEFAULT NULL, "hasnoclientprice" boolean DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientid",
+           t."clientinvoicelineid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."clientpriceid",
+           t."clientpriceref",
+           t."compositeenddate",
+           t."compositestartdate",
+           t."dispatchloadid",
+           t."dispatchorderno",
+           t."failurecode",
+           t."fromdate",
+           t."hazardgroupid",
+           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
+           t."invoicelinetypeid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."noofdays",
+           t."processeddate",
+           t."processeddatetime",
+           t."salesorderid",
+           t."salesorderno",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."serviceitemname",
+           t."smartmetergroupid",
+           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
+           t."todate",
+           t."trafficlightid",
+           t."certificateno",
+           t."dispatchloadno",
+           t."stocklocationname",
+           t."isassetactivity",
+           t."isassetstorage",
+           t."isallresortandpalletisation",
+           t."clientinvoiceid",
+           t."destructioncertificateid",
+           t."stocktakeref",
+           t."hasclientinvoiceid",
+           t."istransportinboundcostplusbasis",
+           t."istransportoutboundcostplusbasis",
+           t."invoiceref",
+           t."hazardousbatteryconsignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
+           t."clientinvoicelinestatusname",
+           t."istonnedestroyed",
+           t."hasclientprice",
+           t."hasnoclientprice",
+           t."clientinvoicegroupid",
+           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid")
+    FROM dbo."clientinvoiceline" t
+    WHERE ($16 IS NULL OR t."clientinvoiceid" = $16)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_AssetActivity
+CREATE TYPE dbo."usp_getclientinvoiceline_assetactivity_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "clientinvoiceid" integer, "dispatchorderno" integer, "failurecategoryname" text, "hazardgroupname" text, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer, "servicecontractname" text, "serviceitemfullname" text, "smartmetergroupname" text, "clientprice" numeric, "certificatenotext" text);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_assetactivity"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_assetactivity_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientinvoiceid",
+           t."dispatchorderno",
+           t."failurecategoryname",
+           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."linepriceexcvat",
+           t."processeddate",
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."serviceitemfullname",
+           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
+           t."clientprice",
+           t."certificatenotext"
+    FROM dbo."clientinvoiceline" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_AssetStorage
+CREATE TYPE dbo."usp_getclientinvoiceline_assetstorage_row" AS ("assetserialno" text, "clientinvoiceid" integer, "compositeenddate" date, "compositestartdate" date, "fromdate" date, "invoicelinetypename" text, "isrhd" boolean, "itemqty" integer, "laststocklocationname" text, "linepriceexcvat" numeric, "noofdays" integer, "todate" date, "clientprice" numeric, "lastassetstatusname" text, "ishazardousbatteryanddestructionapproved" boolean);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_assetstorage"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_assetstorage_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."clientinvoiceid",
+           t."compositeenddate",
+           t."compositestartdate",
+           t."fromdate",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."isrhd",
+           t."itemqty",
+           t."laststocklocationname",
+           t."linepriceexcvat",
+           t."noofdays",
+           t."todate",
+           t."clientprice",
+           t."lastassetstatusname",
+           t."ishazardousbatteryanddestructionapproved"
+    FROM dbo."clientinvoiceline" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_CalcAssetStorageRefresh
+CREATE FUNCTION dbo."usp_processclientinvoiceline_calcassetstoragerefresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_CalcAssetStorageRefresh', NULL, NULL);
+END $$;
+
+-- Silos/ClientInvoiceLine_CalcAssetStorageWeekRefresh
+CREATE FUNCTION dbo."usp_processclientinvoiceline_calcassetstorageweekrefresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_CalcAssetStorageWeekRefresh', NULL, NULL);
+END $$;
+
+-- Silos/ClientInvoiceLine_ClientInvoiceSummary
+CREATE TYPE dbo."usp_getclientinvoiceline_clientinvoicesummary_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "trafficlightid" integer, "clientinvoiceid" integer, "totalpriceexcvat" numeric, "totalpriceincvat" numeric, "totalpricevat" numeric, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_clientinvoicesummary"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_clientinvoicesummary_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientid",
+           t."invoicelinetypeid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."trafficlightid",
+           t."clientinvoiceid",
+           t."totalpriceexcvat",
+           t."totalpriceincvat",
+           t."totalpricevat",
+           t."hazardousbatteryconsignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid")
+    FROM dbo."clientinvoiceline" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_ClientPriceRefresh
+CREATE FUNCTION dbo."usp_processclientinvoiceline_clientpricerefresh"("clientinvoiceid" integer DEFAULT NULL, "ispricerefreshreq" boolean DEFAULT NULL, "isovernight" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_ClientPriceRefresh', NULL, '@ClientInvoiceID=' || coalesce($1::text, 'NULL') || ', ' || '@IsPriceRefreshReq=' || coalesce($2::text, 'NULL') || ', ' || '@IsOvernight=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- Silos/ClientInvoiceLine_CostPlusTransport
+CREATE TYPE dbo."usp_getclientinvoiceline_costplustransport_row" AS ("clientinvoiceid" integer, "dispatchloadno" integer, "dispatchorderno" integer, "invoicelinetypename" text, "itemcost" numeric, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_costplustransport"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_costplustransport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceid",
+           t."dispatchloadno",
+           t."dispatchorderno",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemcost",
+           t."itemqty",
+           t."linepriceexcvat",
+           t."processeddate",
+           t."salesorderno"
+    FROM dbo."clientinvoiceline" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_ExportList
+CREATE TYPE dbo."usp_getclientinvoiceline_exportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "certificateno" integer, "clientid" integer, "clientinvoiceid" integer, "clientinvoicelinestatusname" text, "clientname" text, "clientpriceid" integer, "clientpriceref" text, "compositeenddate" date, "compositestartdate" date, "dispatchloadno" integer, "dispatchorderno" integer, "failurecode" text, "fromdate" date, "hazardgroupid" integer, "hazardgroupname" text, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "noofdays" integer, "processeddate" date, "processeddatetime" timestamp, "salesorderid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemname" text, "smartmetergroupid" integer, "smartmetergroupname" text, "stocklocationname" text, "stocktakeref" text, "todate" date, "trafficlightid" integer, "hasclientprice" boolean, "hasnoclientprice" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_exportlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "certificateno" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, "dispatchloadno" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "processeddate" date DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "hasclientprice" boolean DEFAULT NULL, "hasnoclientprice" boolean DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_exportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."certificateno",
+           t."clientid",
+           t."clientinvoiceid",
+           t."clientinvoicelinestatusname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."clientpriceid",
+           t."clientpriceref",
+           t."compositeenddate",
+           t."compositestartdate",
+           t."dispatchloadno",
+           t."dispatchorderno",
+           t."failurecode",
+           t."fromdate",
+           t."hazardgroupid",
+           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
+           t."hazardousbatteryconsignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
+           t."invoicelinetypeid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."noofdays",
+           t."processeddate",
+           t."processeddatetime",
+           t."salesorderid",
+           t."salesorderno",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."serviceitemname",
+           t."smartmetergroupid",
+           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
+           t."stocklocationname",
+           t."stocktakeref",
+           t."todate",
+           t."trafficlightid",
+           t."hasclientprice",
+           t."hasnoclientprice",
+           t."clientinvoicegroupid",
+           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid")
+    FROM dbo."clientinvoiceline" t
+    WHERE ($6 IS NULL OR t."clientinvoiceid" = $6)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_KGDestroyed
+CREATE TYPE dbo."usp_getclientinvoiceline_kgdestroyed_row" AS ("certificatenotext" text, "clientinvoiceid" integer, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "clientprice" numeric);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_kgdestroyed"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_kgdestroyed_row" LANGUAGE sql STABLE AS $$
+    SELECT t."certificatenotext",
+           t."clientinvoiceid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."linepriceexcvat",
+           t."processeddate",
+           t."clientprice"
+    FROM dbo."clientinvoiceline" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_MonthlyFee
+CREATE TYPE dbo."usp_getclientinvoiceline_monthlyfee_row" AS ("clientinvoiceid" integer, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "clientprice" numeric);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_monthlyfee"()
+RETURNS SETOF dbo."usp_getclientinvoiceline_monthlyfee_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."linepriceexcvat",
+           t."processeddate",
+           t."clientprice"
+    FROM dbo."clientinvoiceline" t
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_PalletStorage
+CREATE TYPE dbo."usp_getclientinvoiceline_palletstorage_row" AS ("clientinvoiceid" integer, "compositestartdate" date, "fromdate" date, "invoicelinetypename" text, "itemqty" integer, "laststocklocationname" text, "linepriceexcvat" numeric, "todate" date, "clientprice" numeric);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_palletstorage"()
+RETURNS SETOF dbo."usp_getclientinvoiceline_palletstorage_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceid",
+           t."compositestartdate",
+           t."fromdate",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."laststocklocationname",
+           t."linepriceexcvat",
+           t."todate",
+           t."clientprice"
+    FROM dbo."clientinvoiceline" t
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_Refresh
+CREATE FUNCTION dbo."usp_processclientinvoiceline_refresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_Refresh', NULL, NULL);
+END $$;
+
+-- Silos/ClientInvoiceLine_ReportList
+CREATE TYPE dbo."usp_getclientinvoiceline_reportlist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "invoicelinetypename" text, "locationname" text, "processeddatetime" timestamp, "returnreasonname" text, "trackingcode" text, "consignmentclientname" text, "thnreportmodelgroupname" text);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_reportlist"("processeddate" date DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."compositeownerclientname",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."locationname",
+           t."processeddatetime",
+           t."returnreasonname",
+           t."trackingcode",
+           t."consignmentclientname",
+           t."thnreportmodelgroupname"
+    FROM dbo."clientinvoiceline" t
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_Summary
+CREATE TYPE dbo."usp_getclientinvoiceline_summary_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientprice" numeric, "clientpriceid" integer, "clientpriceref" text, "hasclientprice" boolean, "hasclientpriceorfutureprocesseddate" boolean, "hasnoclientprice" boolean, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "processeddate" date, "smartmetergroupid" integer, "smartmetergroupname" text, "trafficlightid" integer, "clientinvoiceid" integer, "markuppercent" numeric, "invoiceref" text, "totalpriceexcvat" numeric, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_summary"("processedfromdate" date DEFAULT NULL, "processedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, "hasclientprice" boolean DEFAULT NULL, "hasnoclientprice" boolean DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_summary_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."clientprice",
+           t."clientpriceid",
+           t."clientpriceref",
+           t."hasclientprice",
+           t."hasclientpriceorfutureprocesseddate",
+           t."hasnoclientprice",
+           t."hazardgroupid",
+           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
+           t."invoicelinetypeid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."processeddate",
+           t."smartmetergroupid",
+           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
+           t."trafficlightid",
+           t."clientinvoiceid",
+           t."markuppercent",
+           t."invoiceref",
+           t."totalpriceexcvat",
+           t."hazardousbatteryconsignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
+           t."clientinvoicelinestatusname"
+    FROM dbo."clientinvoiceline" t
+    WHERE ($12 IS NULL OR t."clientinvoiceid" = $12)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_TonneDestroyed
+CREATE TYPE dbo."usp_getclientinvoiceline_tonnedestroyed_row" AS ("certificatenotext" text, "clientinvoiceid" integer, "clientprice" numeric, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_tonnedestroyed"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_tonnedestroyed_row" LANGUAGE sql STABLE AS $$
+    SELECT t."certificatenotext",
+           t."clientinvoiceid",
+           t."clientprice",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."linepriceexcvat",
+           t."processeddate"
+    FROM dbo."clientinvoiceline" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceLineType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceLineType_GridList
+CREATE TYPE dbo."usp_getclientinvoicelinetype_gridlist_row" AS ("clientid" integer, "invoicelinetypeid" integer, "invoicelinetypename" text, "isselected" boolean, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getclientinvoicelinetype_gridlist"("clientid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicelinetype_gridlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."invoicelinetypeid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."isselected",
+           t."trafficlightid"
+    FROM dbo."clientinvoicelinetype" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+      AND (NOT coalesce($2, false) OR t."isselected")
+    ORDER BY t."clientinvoicelinetypeid"
+$$;
+
+-- Silos/ClientInvoiceLineType_IsSelected
+CREATE FUNCTION dbo."usp_processclientinvoicelinetype_isselected"("clientid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLineType_IsSelected', NULL, '@ClientID=' || coalesce($1::text, 'NULL') || ', ' || '@InvoiceLineTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceNominalBreakdown
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceNominalBreakdown
+CREATE TYPE dbo."usp_getclientinvoicenominalbreakdown_row" AS ("clientinvoiceid" integer, "totalexcvat" numeric, "clientinvoicenominalbreakdownid" integer, "nominalfullname" text);
+CREATE FUNCTION dbo."usp_getclientinvoicenominalbreakdown"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicenominalbreakdown_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceid",
+           t."totalexcvat",
+           t."clientinvoicenominalbreakdownid",
+           t."nominalfullname"
+    FROM dbo."clientinvoicenominalbreakdown" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicenominalbreakdownid"
+$$;
+
+-- Silos/ClientInvoiceNominalBreakdown_Refresh
+CREATE FUNCTION dbo."usp_processclientinvoicenominalbreakdown_refresh"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceNominalBreakdown_Refresh', NULL, '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceQuery
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceQuery
+CREATE TYPE dbo."usp_getclientinvoicequery_row" AS ("clientinvoiceid" integer, "clientinvoicequeryid" integer, "queryclosedbyuid" integer, "queryclosednotes" text, "querynotes" text, "isclosed" boolean, "querybytext" text, "clientid" integer, "queryclosedbyuserdisplayname" text, "hasdebitorcreditline" boolean, "statementversionno" integer, "subitletext" text);
+CREATE FUNCTION dbo."usp_getclientinvoicequery"("clientinvoicequeryid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicequery_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceid",
+           t."clientinvoicequeryid",
+           t."queryclosedbyuid",
+           t."queryclosednotes",
+           t."querynotes",
+           t."isclosed",
+           t."querybytext",
+           t."clientid",
+           t."queryclosedbyuserdisplayname",
+           t."hasdebitorcreditline",
+           t."statementversionno",
+           t."subitletext"
+    FROM dbo."clientinvoicequery" t
+    WHERE ($1 IS NULL OR t."clientinvoicequeryid" = $1)
+    ORDER BY t."clientinvoicequeryid"
+$$;
+
+-- Silos/ClientInvoiceQuery
+CREATE FUNCTION dbo."usp_saveclientinvoicequery"("clientinvoiceid" integer DEFAULT NULL, INOUT "clientinvoicequeryid" integer DEFAULT NULL, "queryclosedbyuid" integer DEFAULT NULL, "queryclosednotes" text DEFAULT NULL, "querynotes" text DEFAULT NULL, "querybytext" text DEFAULT NULL, "clientid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."clientinvoicequery" AS t ("clientinvoiceid", "queryclosedbyuid", "queryclosednotes", "querynotes", "querybytext", "clientid", "webuid") VALUES ($1, $3, $4, $5, $6, $7, $8) RETURNING t."clientinvoicequeryid" INTO "usp_saveclientinvoicequery"."clientinvoicequeryid";
+    ELSE
+        UPDATE dbo."clientinvoicequery" AS t SET "clientinvoiceid" = $1, "queryclosedbyuid" = $3, "queryclosednotes" = $4, "querynotes" = $5, "querybytext" = $6, "clientid" = $7, "webuid" = $8 WHERE t."clientinvoicequeryid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ClientInvoiceQuery
+CREATE FUNCTION dbo."usp_deleteclientinvoicequery"("clientinvoicequeryid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientinvoicequery" t WHERE t."clientinvoicequeryid" = $1;
+END $$;
+
+-- Silos/ClientInvoiceQuery_List
+CREATE TYPE dbo."usp_getclientinvoicequery_list_row" AS ("addeddatetime" timestamp, "clientinvoiceid" integer, "clientinvoicequeryid" integer, "querycloseddatetime" timestamp, "queryclosedshortnotes" text, "queryshortnotes" text, "clientinvoicequerystatusname" text, "querybytext" text, "trafficlightid" integer, "statementversionno" integer, "clientid" integer, "queryclosedbyuserdisplayname" text, "clientinvoicequeryfilecount" integer, "queryno" text);
+CREATE FUNCTION dbo."usp_getclientinvoicequery_list"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicequery_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addeddatetime",
+           t."clientinvoiceid",
+           t."clientinvoicequeryid",
+           t."querycloseddatetime",
+           t."queryclosedshortnotes",
+           t."queryshortnotes",
+           t."clientinvoicequerystatusname",
+           t."querybytext",
+           t."trafficlightid",
+           t."statementversionno",
+           t."clientid",
+           t."queryclosedbyuserdisplayname",
+           (SELECT count(*)::int FROM dbo."clientinvoicequeryfile" x WHERE x."clientinvoicequeryid" = t."clientinvoicequeryid"),
+           t."queryno"
+    FROM dbo."clientinvoicequery" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicequeryid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceQueryFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceQueryFile
+CREATE TYPE dbo."usp_getclientinvoicequeryfile_row" AS ("clientinvoicequeryfileid" integer, "clientinvoicequeryid" integer, "filerefid" integer, "lastupdatedtext" text, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getclientinvoicequeryfile"()
+RETURNS SETOF dbo."usp_getclientinvoicequeryfile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoicequeryfileid",
+           t."clientinvoicequeryid",
+           t."filerefid",
+           t."lastupdatedtext",
+           t."filereffullname"
+    FROM dbo."clientinvoicequeryfile" t
+    ORDER BY t."clientinvoicequeryfileid"
+$$;
+
+-- Silos/ClientInvoiceQueryFile
+CREATE FUNCTION dbo."usp_saveclientinvoicequeryfile"(INOUT "clientinvoicequeryfileid" integer DEFAULT NULL, "clientinvoicequeryid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."clientinvoicequeryfile" AS t ("clientinvoicequeryid", "filerefid") VALUES ($2, $3) RETURNING t."clientinvoicequeryfileid" INTO "usp_saveclientinvoicequeryfile"."clientinvoicequeryfileid";
+    ELSE
+        UPDATE dbo."clientinvoicequeryfile" AS t SET "clientinvoicequeryid" = $2, "filerefid" = $3 WHERE t."clientinvoicequeryfileid" = $1;
+    END IF;
+END $$;
+
+-- Silos/ClientInvoiceQueryFile
+CREATE FUNCTION dbo."usp_deleteclientinvoicequeryfile"("clientinvoicequeryfileid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientinvoicequeryfile" t WHERE t."clientinvoicequeryfileid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceStatus
+CREATE TYPE dbo."usp_getclientinvoicestatus_row" AS ("invoicestatusid" integer, "invoicestatusname" text, "isclientvisible" boolean, "isstatement" boolean);
+CREATE FUNCTION dbo."usp_getclientinvoicestatus"("isclientvisible" boolean DEFAULT NULL, "isstatement" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicestatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."invoicestatusid",
+           t."invoicestatusname",
+           t."isclientvisible",
+           t."isstatement"
+    FROM dbo."clientinvoicestatus" t
+    ORDER BY t."clientinvoicestatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientInvoiceSummaryLine
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientInvoiceSummaryLine
+CREATE TYPE dbo."usp_getclientinvoicesummaryline_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoiceid" integer, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "invoicelineno" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "totalpriceexcvat" numeric, "trafficlightid" integer, "clientinvoicelinestatusname" text);
+CREATE FUNCTION dbo."usp_getclientinvoicesummaryline"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicesummaryline_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientid",
+           t."clientinvoiceid",
+           t."hazardousbatteryconsignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
+           t."invoicelineno",
+           t."invoicelinetypeid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."totalpriceexcvat",
+           t."trafficlightid",
+           t."clientinvoicelinestatusname"
+    FROM dbo."clientinvoicesummaryline" t
+    ORDER BY t."clientinvoicesummarylineid"
+$$;
+
+-- Silos/ClientInvoiceSummaryLine_FullList
+CREATE TYPE dbo."usp_getclientinvoicesummaryline_fulllist_row" AS ("clientinvoiceid" integer, "description" text, "invoicelineno" text, "invoicelinetypename" text, "itemprice" numeric, "itemqty" integer, "totalpriceexcvat" numeric);
+CREATE FUNCTION dbo."usp_getclientinvoicesummaryline_fulllist"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicesummaryline_fulllist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceid",
+           t."description",
+           t."invoicelineno",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemprice",
+           t."itemqty",
+           t."totalpriceexcvat"
+    FROM dbo."clientinvoicesummaryline" t
+    ORDER BY t."clientinvoicesummarylineid"
+$$;
+
+-- Silos/ClientInvoiceSummaryLine_PendingList
+CREATE TYPE dbo."usp_getclientinvoicesummaryline_pendinglist_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientinvoicelinestatusname" text, "clientname" text, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "salesorderid" integer, "salesorderno" integer, "totalpriceexcvat" numeric, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getclientinvoicesummaryline_pendinglist"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicesummaryline_pendinglist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientid",
+           t."clientinvoicegroupid",
+           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
+           t."clientinvoicelinestatusname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."hazardousbatteryconsignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
+           t."invoicelinetypeid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."salesorderid",
+           t."salesorderno",
+           t."totalpriceexcvat",
+           t."trafficlightid"
+    FROM dbo."clientinvoicesummaryline" t
+    ORDER BY t."clientinvoicesummarylineid"
+$$;
+
+-- Silos/ClientInvoiceSummaryLine_SimpleList
+CREATE TYPE dbo."usp_getclientinvoicesummaryline_simplelist_row" AS ("clientinvoicesummarylineid" integer, "clientinvoicesummarylinetext" text);
+CREATE FUNCTION dbo."usp_getclientinvoicesummaryline_simplelist"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicesummaryline_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoicesummarylineid",
+           t."clientinvoicesummarylinetext"
+    FROM dbo."clientinvoicesummaryline" t
+    ORDER BY t."clientinvoicesummarylineid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientPrice
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientPrice
+CREATE TYPE dbo."usp_getclientprice_row" AS ("assetmodelid" integer, "assettypeid" integer, "clientid" integer, "clientpriceid" integer, "hazardgroupid" integer, "invoicelinetypeid" integer, "smartmetergroupid" integer, "clientpriceref" text, "hassmartmetergroup" boolean, "iscostplus" boolean, "isnotcostplus" boolean);
+CREATE FUNCTION dbo."usp_getclientprice"("clientpriceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientprice_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assettypeid",
+           t."clientid",
+           t."clientpriceid",
+           t."hazardgroupid",
+           t."invoicelinetypeid",
+           t."smartmetergroupid",
+           t."clientpriceref",
+           t."hassmartmetergroup",
+           t."iscostplus",
+           t."isnotcostplus"
+    FROM dbo."clientprice" t
+    WHERE ($1 IS NULL OR t."clientpriceid" = $1)
+    ORDER BY t."clientpriceid"
+$$;
+
+-- Silos/ClientPrice
+CREATE FUNCTION dbo."usp_saveclientprice"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "clientpriceid" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $4 IS NULL OR $4 = 0 THEN
+        INSERT INTO dbo."clientprice" AS t ("assetmodelid", "assettypeid", "clientid", "hazardgroupid", "invoicelinetypeid", "smartmetergroupid") VALUES ($1, $2, $3, $5, $6, $7) RETURNING t."clientpriceid" INTO "usp_saveclientprice"."clientpriceid";
+    ELSE
+        UPDATE dbo."clientprice" AS t SET "assetmodelid" = $1, "assettypeid" = $2, "clientid" = $3, "hazardgroupid" = $5, "invoicelinetypeid" = $6, "smartmetergroupid" = $7 WHERE t."clientpriceid" = $4;
+    END IF;
+END $$;
+
+-- Silos/ClientPrice
+CREATE FUNCTION dbo."usp_deleteclientprice"("clientpriceid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientprice" t WHERE t."clientpriceid" = $1;
+END $$;
+
+-- Silos/ClientPrice_List
+CREATE TYPE dbo."usp_getclientprice_list_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientpriceid" integer, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "smartmetergroupid" integer, "smartmetergroupname" text, "iscostplus" boolean, "isnotcostplus" boolean, "clientprice" numeric, "clientpriceitemid" integer, "currentfromdate" date, "fromdate" date, "hasclientpriceitem" boolean, "hasnoclientpriceitem" boolean, "markuppercent" numeric, "trafficlightid" integer, "invoicepricebasisname" text, "hasclientprice" boolean, "lastupdatedtext" text, "clientpriceref" text);
+CREATE FUNCTION dbo."usp_getclientprice_list"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "fromdate" date DEFAULT NULL, "hasclientpriceitem" boolean DEFAULT NULL, "hasnoclientpriceitem" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientprice_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."clientpriceid",
+           t."hazardgroupid",
+           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
+           t."invoicelinetypeid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."smartmetergroupid",
+           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
+           t."iscostplus",
+           t."isnotcostplus",
+           t."clientprice",
+           t."clientpriceitemid",
+           t."currentfromdate",
+           t."fromdate",
+           t."hasclientpriceitem",
+           t."hasnoclientpriceitem",
+           t."markuppercent",
+           t."trafficlightid",
+           t."invoicepricebasisname",
+           t."hasclientprice",
+           t."lastupdatedtext",
+           t."clientpriceref"
+    FROM dbo."clientprice" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."clientid" = $3)
+      AND ($4 IS NULL OR t."hazardgroupid" = $4)
+      AND ($5 IS NULL OR t."invoicelinetypeid" = $5)
+      AND ($6 IS NULL OR t."smartmetergroupid" = $6)
+    ORDER BY t."clientpriceid"
+$$;
+
+-- Silos/ClientPrice_SimpleList
+CREATE TYPE dbo."usp_getclientprice_simplelist_row" AS ("assetmodelid" integer, "assettypeid" integer, "clientid" integer, "clientpriceid" integer, "clientpriceref" text, "hazardgroupid" integer, "invoicelinetypeid" integer, "smartmetergroupid" integer);
+CREATE FUNCTION dbo."usp_getclientprice_simplelist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientprice_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assettypeid",
+           t."clientid",
+           t."clientpriceid",
+           t."clientpriceref",
+           t."hazardgroupid",
+           t."invoicelinetypeid",
+           t."smartmetergroupid"
+    FROM dbo."clientprice" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."clientid" = $3)
+      AND ($4 IS NULL OR t."hazardgroupid" = $4)
+      AND ($5 IS NULL OR t."invoicelinetypeid" = $5)
+      AND ($6 IS NULL OR t."smartmetergroupid" = $6)
+    ORDER BY t."clientpriceid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientPriceItem
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientPriceItem
+CREATE TYPE dbo."usp_getclientpriceitem_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientprice" numeric, "clientpriceid" integer, "clientpriceitemid" integer, "fromdate" date, "invoicelinetypeid" integer, "invoicelinetypename" text, "iscurrent" boolean, "lastupdatedtext" text, "markuppercent" numeric, "todate" date, "trafficlightid" integer, "assetmodelid" integer, "hazardgroupid" integer, "smartmetergroupid" integer);
+CREATE FUNCTION dbo."usp_getclientpriceitem"("clientpriceid" integer DEFAULT NULL, "clientpriceitemid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientpriceitem_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."clientprice",
+           t."clientpriceid",
+           t."clientpriceitemid",
+           t."fromdate",
+           t."invoicelinetypeid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."iscurrent",
+           t."lastupdatedtext",
+           t."markuppercent",
+           t."todate",
+           t."trafficlightid",
+           t."assetmodelid",
+           t."hazardgroupid",
+           t."smartmetergroupid"
+    FROM dbo."clientpriceitem" t
+    WHERE ($1 IS NULL OR t."clientpriceid" = $1)
+      AND ($2 IS NULL OR t."clientpriceitemid" = $2)
+    ORDER BY t."clientpriceitemid"
+$$;
+
+-- Silos/ClientPriceItem
+CREATE FUNCTION dbo."usp_saveclientpriceitem"("clientprice" numeric DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, INOUT "clientpriceitemid" integer DEFAULT NULL, "fromdate" date DEFAULT NULL, "markuppercent" numeric DEFAULT NULL, "clientid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."clientpriceitem" AS t ("clientprice", "clientpriceid", "fromdate", "markuppercent", "clientid", "invoicelinetypeid", "assettypeid") VALUES ($1, $2, $4, $5, $6, $7, $8) RETURNING t."clientpriceitemid" INTO "usp_saveclientpriceitem"."clientpriceitemid";
+    ELSE
+        UPDATE dbo."clientpriceitem" AS t SET "clientprice" = $1, "clientpriceid" = $2, "fromdate" = $4, "markuppercent" = $5, "clientid" = $6, "invoicelinetypeid" = $7, "assettypeid" = $8 WHERE t."clientpriceitemid" = $3;
+    END IF;
+END $$;
+
+-- Silos/ClientPriceItem
+CREATE FUNCTION dbo."usp_deleteclientpriceitem"("clientpriceitemid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientpriceitem" t WHERE t."clientpriceitemid" = $1;
+END $$;
+
+-- Silos/ClientPriceItem_FuturePriceCount
+CREATE TYPE dbo."usp_getclientpriceitem_futurepricecount_row" AS ("assettypeid" integer, "clientid" integer, "fromdate" date, "futurepricewithdifferentfromdatecount" integer, "futurepricewithsamefromdatecount" integer, "invoicelinetypeid" integer, "nofuturepricecount" integer, "pricecount" integer);
+CREATE FUNCTION dbo."usp_getclientpriceitem_futurepricecount"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "fromdate" date DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientpriceitem_futurepricecount_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           t."clientid",
+           t."fromdate",
+           t."futurepricewithdifferentfromdatecount",
+           t."futurepricewithsamefromdatecount",
+           t."invoicelinetypeid",
+           t."nofuturepricecount",
+           t."pricecount"
+    FROM dbo."clientpriceitem" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+      AND ($2 IS NULL OR t."clientid" = $2)
+      AND ($3 IS NULL OR t."fromdate" = $3)
+      AND ($4 IS NULL OR t."invoicelinetypeid" = $4)
+    ORDER BY t."clientpriceitemid"
+$$;
+
+-- Silos/ClientPriceItem_Increment
+CREATE FUNCTION dbo."usp_processclientpriceitem_increment"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "clientpriceitemcount" integer DEFAULT NULL, "fromdate" date DEFAULT NULL, "incrementamt" numeric DEFAULT NULL, "incrementpercent" numeric DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientPriceItem_Increment', NULL, '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientID=' || coalesce($2::text, 'NULL') || ', ' || '@ClientPriceItemCount=' || coalesce($3::text, 'NULL') || ', ' || '@FromDate=' || coalesce($4::text, 'NULL') || ', ' || '@IncrementAmt=' || coalesce($5::text, 'NULL') || ', ' || '@IncrementPercent=' || coalesce($6::text, 'NULL') || ', ' || '@InvoiceLineTypeID=' || coalesce($7::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientPriceReview
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientPriceReview
+CREATE TYPE dbo."usp_getclientpricereview_row" AS ("clientid" integer, "clientpricereviewid" integer, "nextpricereviewduedate" date, "notes" text, "pricereviewcompletedbyuid" integer, "pricereviewdate" date);
+CREATE FUNCTION dbo."usp_getclientpricereview"("clientpricereviewid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientpricereview_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientpricereviewid",
+           t."nextpricereviewduedate",
+           t."notes",
+           t."pricereviewcompletedbyuid",
+           t."pricereviewdate"
+    FROM dbo."clientpricereview" t
+    WHERE ($1 IS NULL OR t."clientpricereviewid" = $1)
+    ORDER BY t."clientpricereviewid"
+$$;
+
+-- Silos/ClientPriceReview
+CREATE FUNCTION dbo."usp_saveclientpricereview"("clientid" integer DEFAULT NULL, INOUT "clientpricereviewid" integer DEFAULT NULL, "nextpricereviewduedate" date DEFAULT NULL, "notes" text DEFAULT NULL, "pricereviewcompletedbyuid" integer DEFAULT NULL, "pricereviewdate" date DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."clientpricereview" AS t ("clientid", "nextpricereviewduedate", "notes", "pricereviewcompletedbyuid", "pricereviewdate") VALUES ($1, $3, $4, $5, $6) RETURNING t."clientpricereviewid" INTO "usp_saveclientpricereview"."clientpricereviewid";
+    ELSE
+        UPDATE dbo."clientpricereview" AS t SET "clientid" = $1, "nextpricereviewduedate" = $3, "notes" = $4, "pricereviewcompletedbyuid" = $5, "pricereviewdate" = $6 WHERE t."clientpricereviewid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ClientPriceReview
+CREATE FUNCTION dbo."usp_deleteclientpricereview"("clientpricereviewid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientpricereview" t WHERE t."clientpricereviewid" = $1;
+END $$;
+
+-- Silos/ClientPriceReview_FullList
+CREATE TYPE dbo."usp_getclientpricereview_fulllist_row" AS ("clientid" integer, "clientname" text, "clientpricereviewstatusname" text, "filterclientpricereviewstatusid" integer, "lastpricereviewdate" date, "nextpricereviewduedate" date, "trafficlightid" integer, "clientinvoicelinetypecount" integer, "clientpricecount" integer);
+CREATE FUNCTION dbo."usp_getclientpricereview_fulllist"("lastpricereviewfromdate" date DEFAULT NULL, "lastpricereviewtodate" date DEFAULT NULL, "nextpricereviewduefromdate" date DEFAULT NULL, "nextpricereviewduetodate" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "filterclientpricereviewstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientpricereview_fulllist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."clientpricereviewstatusname",
+           t."filterclientpricereviewstatusid",
+           t."lastpricereviewdate",
+           t."nextpricereviewduedate",
+           t."trafficlightid",
+           t."clientinvoicelinetypecount",
+           t."clientpricecount"
+    FROM dbo."clientpricereview" t
+    WHERE ($3 IS NULL OR t."nextpricereviewduedate" >= $3)
+      AND ($4 IS NULL OR t."nextpricereviewduedate"::date <= $4::date)
+      AND ($5 IS NULL OR t."clientid" = $5)
+    ORDER BY t."clientpricereviewid"
+$$;
+
+-- Silos/ClientPriceReview_List
+CREATE TYPE dbo."usp_getclientpricereview_list_row" AS ("clientid" integer, "clientname" text, "clientpricereviewid" integer, "nextpricereviewduedate" date, "pricereviewdate" date, "pricereviewcompletedtext" text, "shortnotes" text);
+CREATE FUNCTION dbo."usp_getclientpricereview_list"("nextpricereviewduefromdate" date DEFAULT NULL, "nextpricereviewduetodate" date DEFAULT NULL, "pricereviewfromdate" date DEFAULT NULL, "pricereviewtodate" date DEFAULT NULL, "clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientpricereview_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."clientpricereviewid",
+           t."nextpricereviewduedate",
+           t."pricereviewdate",
+           t."pricereviewcompletedtext",
+           t."shortnotes"
+    FROM dbo."clientpricereview" t
+    WHERE ($1 IS NULL OR t."nextpricereviewduedate" >= $1)
+      AND ($2 IS NULL OR t."nextpricereviewduedate"::date <= $2::date)
+      AND ($3 IS NULL OR t."pricereviewdate" >= $3)
+      AND ($4 IS NULL OR t."pricereviewdate"::date <= $4::date)
+      AND ($5 IS NULL OR t."clientid" = $5)
+    ORDER BY t."clientpricereviewid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientPriceReviewStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientPriceReviewStatus
+CREATE TYPE dbo."usp_getclientpricereviewstatus_row" AS ("clientpricereviewstatusid" integer, "clientpricereviewstatusname" text);
+CREATE FUNCTION dbo."usp_getclientpricereviewstatus"()
+RETURNS SETOF dbo."usp_getclientpricereviewstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientpricereviewstatusid",
+           t."clientpricereviewstatusname"
+    FROM dbo."clientpricereviewstatus" t
+    ORDER BY t."clientpricereviewstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientSIMIMEI
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientSIMIMEI
+CREATE TYPE dbo."usp_getclientsimimei_row" AS ("assetid" integer, "assetserialno" text, "clientid" integer, "clientsimimeiid" integer, "isused" boolean, "simimeino" text, "useddate" date, "trafficlightid" integer, "clientname" text, "isunused" boolean);
+CREATE FUNCTION dbo."usp_getclientsimimei"("usedfromdate" date DEFAULT NULL, "usedtodate" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "isused" boolean DEFAULT NULL, "isunused" boolean DEFAULT NULL, "dbsearchtext" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientsimimei_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetserialno",
+           t."clientid",
+           t."clientsimimeiid",
+           t."isused",
+           t."simimeino",
+           t."useddate",
+           t."trafficlightid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."isunused"
+    FROM dbo."clientsimimei" t
+    WHERE ($3 IS NULL OR t."clientid" = $3)
+    ORDER BY t."clientsimimeiid"
+$$;
+
+-- Silos/ClientSIMIMEI
+CREATE FUNCTION dbo."usp_deleteclientsimimei"("clientsimimeiid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientsimimei" t WHERE t."clientsimimeiid" = $1;
+END $$;
+
+-- Silos/ClientSIMIMEI_Commit
+CREATE FUNCTION dbo."usp_processclientsimimei_commit"("clientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEI_Commit', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ClientSIMIMEI_InvalidImport
+CREATE TYPE dbo."usp_getclientsimimei_invalidimport_row" AS ("clientid" integer, "clientsimimeiimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text, "simimeino" text);
+CREATE FUNCTION dbo."usp_getclientsimimei_invalidimport"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientsimimei_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientsimimeiimportid",
+           t."errormessage",
+           t."rowno",
+           t."shorterrormessage",
+           t."simimeino"
+    FROM dbo."clientsimimei" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."clientsimimeiid"
+$$;
+
+-- Silos/ClientSIMIMEI_ValidImport
+CREATE TYPE dbo."usp_getclientsimimei_validimport_row" AS ("clientid" integer, "clientsimimeiimportid" integer, "rowno" integer, "simimeino" text);
+CREATE FUNCTION dbo."usp_getclientsimimei_validimport"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientsimimei_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientsimimeiimportid",
+           t."rowno",
+           t."simimeino"
+    FROM dbo."clientsimimei" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."clientsimimeiid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientSIMIMEIImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientSIMIMEIImport_Delete
+CREATE FUNCTION dbo."usp_processclientsimimeiimport_delete"("clientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientsimimeiimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."clientid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEIImport_Delete', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ClientSIMIMEIImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processclientsimimeiimport_deleteinvalid"("clientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."clientsimimeiimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."clientid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEIImport_DeleteInvalid', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ClientSIMIMEIImport_Validate
+CREATE FUNCTION dbo."usp_processclientsimimeiimport_validate"("clientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEIImport_Validate', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientType
+CREATE TYPE dbo."usp_getclienttype_row" AS ("clienttypeid" integer, "clienttypename" text);
+CREATE FUNCTION dbo."usp_getclienttype"()
+RETURNS SETOF dbo."usp_getclienttype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clienttypeid",
+           t."clienttypename"
+    FROM dbo."clienttype" t
+    ORDER BY t."clienttypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ClientTypeItem
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ClientTypeItem_GridList
+CREATE TYPE dbo."usp_getclienttypeitem_gridlist_row" AS ("clientid" integer, "clienttypeid" integer, "clienttypename" text, "isselected" boolean, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getclienttypeitem_gridlist"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclienttypeitem_gridlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clienttypeid",
+           (SELECT x."clienttypename" FROM dbo."clienttype" x WHERE x."clienttypeid" = t."clienttypeid"),
+           t."isselected",
+           t."trafficlightid"
+    FROM dbo."clienttypeitem" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."clienttypeitemid"
+$$;
+
+-- Silos/ClientTypeItem_IsSelected
+CREATE FUNCTION dbo."usp_processclienttypeitem_isselected"("clientid" integer DEFAULT NULL, "clienttypeid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientTypeItem_IsSelected', NULL, '@ClientID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Config
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Config_AssetEventFromDateTime
+CREATE FUNCTION dbo."usp_system_processconfig_asseteventfromdatetime"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_AssetEventFromDateTime', NULL, NULL);
+END $$;
+
+-- Silos/Config_AssetEventToDateTime
+CREATE FUNCTION dbo."usp_system_processconfig_asseteventtodatetime"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_AssetEventToDateTime', NULL, NULL);
+END $$;
+
+-- Silos/Config_AzureLevelElevatedDateTime
+CREATE FUNCTION dbo."usp_system_processconfig_azurelevelelevateddatetime"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_AzureLevelElevatedDateTime', NULL, NULL);
+END $$;
+
+-- Silos/Config_ConveyorMode
+CREATE TYPE dbo."usp_getconfig_conveyormode_row" AS ("conveyormodeid" integer, "ischeckin" boolean, "ispostcheckinresort" boolean, "configid" integer, "deliverypalletstocklocationname" text, "postcheckinstockcagestocklocationname" text, "conveyorlanecount" integer, "conveyorlaneownerclientcount" integer, "conveyormodename" text, "dispatchpickdispatchorderid" integer, "dispatchpickstockcagestocklocationid" integer, "isdispatchpick" boolean, "isstocktakeresort" boolean, "stocktakeresortstocktakeid" integer, "dispatchpickstockcagestocklocationname" text, "postcheckinresortstocktakeid" integer, "postcheckinresortstocktakeref" text, "stocktakeresortstocktakeref" text, "postcheckinstocktakestocklocationid" integer, "stocktakeresortstocktakestocklocationid" integer, "stocktakeresortstockcagestocklocationname" text, "dispatchpalletresortdispatchpalletname" text, "dispatchpalletresortstocktakeid" integer, "dispatchpalletresortstocktakeref" text, "dispatchpalletresortstocktakestocklocationid" integer, "isdispatchpalletresort" boolean, "isthn" boolean);
+CREATE FUNCTION dbo."usp_getconfig_conveyormode"("configid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconfig_conveyormode_row" LANGUAGE sql STABLE AS $$
+    SELECT t."conveyormodeid",
+           t."ischeckin",
+           t."ispostcheckinresort",
+           t."configid",
+           t."deliverypalletstocklocationname",
+           t."postcheckinstockcagestocklocationname",
+           t."conveyorlanecount",
+           t."conveyorlaneownerclientcount",
+           t."conveyormodename",
+           t."dispatchpickdispatchorderid",
+           t."dispatchpickstockcagestocklocationid",
+           t."isdispatchpick",
+           t."isstocktakeresort",
+           t."stocktakeresortstocktakeid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpickstockcagestocklocationid"),
+           t."postcheckinresortstocktakeid",
+           t."postcheckinresortstocktakeref",
+           t."stocktakeresortstocktakeref",
+           t."postcheckinstocktakestocklocationid",
+           t."stocktakeresortstocktakestocklocationid",
+           t."stocktakeresortstockcagestocklocationname",
+           t."dispatchpalletresortdispatchpalletname",
+           t."dispatchpalletresortstocktakeid",
+           t."dispatchpalletresortstocktakeref",
+           t."dispatchpalletresortstocktakestocklocationid",
+           t."isdispatchpalletresort",
+           t."isthn"
+    FROM dbo."config" t
+    WHERE ($1 IS NULL OR t."configid" = $1)
+    ORDER BY t."configid"
+$$;
+
+-- Silos/Config_ConveyorModeID
+CREATE FUNCTION dbo."usp_processconfig_conveyormodeid"("conveyormodeid" integer DEFAULT NULL, "deliverypalletstocklocationname" text DEFAULT NULL, INOUT "configid" integer DEFAULT NULL, "dispatchpickdispatchorderid" integer DEFAULT NULL, "dispatchpickstockcagestocklocationid" integer DEFAULT NULL, "stocktakeresortstocktakestocklocationid" integer DEFAULT NULL, "postcheckinstocktakestocklocationid" integer DEFAULT NULL, "dispatchpalletresortstocktakestocklocationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        "usp_processconfig_conveyormodeid"."configid" := (SELECT min(c."configid") FROM dbo."config" c);
+    END IF;
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."config" AS t ("conveyormodeid", "deliverypalletstocklocationname", "dispatchpickdispatchorderid", "dispatchpickstockcagestocklocationid", "stocktakeresortstocktakestocklocationid", "postcheckinstocktakestocklocationid", "dispatchpalletresortstocktakestocklocationid") VALUES ($1, $2, $4, $5, $6, $7, $8) RETURNING t."configid" INTO "usp_processconfig_conveyormodeid"."configid";
+    ELSE
+        UPDATE dbo."config" AS t SET "conveyormodeid" = coalesce($1, t."conveyormodeid"), "deliverypalletstocklocationname" = coalesce($2, t."deliverypalletstocklocationname"), "dispatchpickdispatchorderid" = coalesce($4, t."dispatchpickdispatchorderid"), "dispatchpickstockcagestocklocationid" = coalesce($5, t."dispatchpickstockcagestocklocationid"), "stocktakeresortstocktakestocklocationid" = coalesce($6, t."stocktakeresortstocktakestocklocationid"), "postcheckinstocktakestocklocationid" = coalesce($7, t."postcheckinstocktakestocklocationid"), "dispatchpalletresortstocktakestocklocationid" = coalesce($8, t."dispatchpalletresortstocktakestocklocationid") WHERE t."configid" = $3;
+    END IF;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConfig_ConveyorModeID', "usp_processconfig_conveyormodeid"."configid", '@ConveyorModeID=' || coalesce($1::text, 'NULL') || ', ' || '@DeliveryPalletStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@ConfigID=' || coalesce($3::text, 'NULL') || ', ' || '@DispatchPickDispatchOrderID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchPickStockCageStockLocationID=' || coalesce($5::text, 'NULL') || ', ' || '@StocktakeReSortStocktakeStockLocationID=' || coalesce($6::text, 'NULL') || ', ' || '@PostCheckInStocktakeStockLocationID=' || coalesce($7::text, 'NULL') || ', ' || '@DispatchPalletReSortStocktakeStockLocationID=' || coalesce($8::text, 'NULL'));
+END $$;
+
+-- Silos/Config_ConveyorWebDetails
+CREATE TYPE dbo."usp_getconfig_conveyorwebdetails_row" AS ("configid" integer, "stocktakefullname" text, "stocktakeid" integer, "stocktakestocklocationid" integer, "stocklocationname" text, "conveyormodename" text, "dispatchpickstockcagestocklocationid" integer, "dispatchpickdispatchorderid" integer, "dispatchpickstockcagestocklocationname" text, "dispatchpickdispatchordernotext" text, "conveyormodeid" integer, "deliverypalletstocklocationid" integer, "deliverypalletstocklocationname" text);
+CREATE FUNCTION dbo."usp_getconfig_conveyorwebdetails"("configid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconfig_conveyorwebdetails_row" LANGUAGE sql STABLE AS $$
+    SELECT t."configid",
+           t."stocktakefullname",
+           t."stocktakeid",
+           t."stocktakestocklocationid",
+           t."stocklocationname",
+           t."conveyormodename",
+           t."dispatchpickstockcagestocklocationid",
+           t."dispatchpickdispatchorderid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpickstockcagestocklocationid"),
+           t."dispatchpickdispatchordernotext",
+           t."conveyormodeid",
+           t."deliverypalletstocklocationid",
+           t."deliverypalletstocklocationname"
+    FROM dbo."config" t
+    WHERE ($1 IS NULL OR t."configid" = $1)
+    ORDER BY t."configid"
+$$;
+
+-- Silos/Config_Deployment
+CREATE TYPE dbo."usp_system_getconfig_deployment_row" AS ("databaseid" integer, "deploymentdatetime" timestamp, "isdeploymentinprogress" boolean, "iswebcacheexpiry" boolean, "iswebsiteoffline" boolean);
+CREATE FUNCTION dbo."usp_system_getconfig_deployment"()
+RETURNS SETOF dbo."usp_system_getconfig_deployment_row" LANGUAGE sql STABLE AS $$
+    SELECT t."databaseid",
+           t."deploymentdatetime",
+           t."isdeploymentinprogress",
+           t."iswebcacheexpiry",
+           t."iswebsiteoffline"
+    FROM dbo."config" t
+    ORDER BY t."configid"
+$$;
+
+-- Silos/Config_IsSecurityRefresh
+CREATE FUNCTION dbo."usp_processconfig_issecurityrefresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConfig_IsSecurityRefresh', NULL, NULL);
+END $$;
+
+-- Silos/Config_IsWebsiteActionNotification
+CREATE FUNCTION dbo."usp_processconfig_iswebsiteactionnotification"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConfig_IsWebsiteActionNotification', NULL, NULL);
+END $$;
+
+-- Silos/Config_MainStatus
+CREATE TYPE dbo."usp_system_getconfig_mainstatus_row" AS ("buildversion" integer, "dbuserid" integer, "deploymentdatetime" timestamp, "forcedlogoutdatetime" timestamp, "iscompositeactive" boolean, "isdeploymentinprogress" boolean, "logoutnotes" text, "majorversion" integer, "minorversion" integer);
+CREATE FUNCTION dbo."usp_system_getconfig_mainstatus"("dbuserid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_system_getconfig_mainstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."buildversion",
+           t."dbuserid",
+           t."deploymentdatetime",
+           t."forcedlogoutdatetime",
+           t."iscompositeactive",
+           t."isdeploymentinprogress",
+           t."logoutnotes",
+           t."majorversion",
+           t."minorversion"
+    FROM dbo."config" t
+    ORDER BY t."configid"
+$$;
+
+-- Silos/Config_ReSetIsDeploymentInProgress
+CREATE FUNCTION dbo."usp_system_processconfig_resetisdeploymentinprogress"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_ReSetIsDeploymentInProgress', NULL, NULL);
+END $$;
+
+-- Silos/Config_ReSetIsFullValbeTroClientAssetImport
+CREATE FUNCTION dbo."usp_system_processconfig_resetisfullvalbetroclientassetimport"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_ReSetIsFullValbeTroClientAssetImport', NULL, NULL);
+END $$;
+
+-- Silos/Config_ReportText
+CREATE FUNCTION dbo."usp_saveconfig_reporttext"(INOUT "configid" integer DEFAULT NULL, "disposal_summaryemailtext" text DEFAULT NULL, "disposal_summaryintrotext" text DEFAULT NULL, "foreignasset_consignmentclientemailtext" text DEFAULT NULL, "foreignasset_originatorclientemailtext" text DEFAULT NULL, "repatriation_consignmentclientemailtext" text DEFAULT NULL, "repatriation_consignmentclientintrotext" text DEFAULT NULL, "triage_consignmentclientemailtext" text DEFAULT NULL, "triage_consignmentclientintrotext" text DEFAULT NULL, "triage_originatorclientemailtext" text DEFAULT NULL, "triage_originatorclientintrotext" text DEFAULT NULL, "reportaddresstext" text DEFAULT NULL, "reportcontacttext" text DEFAULT NULL, "reportnonconformancetext" text DEFAULT NULL, "repatriation_ownernotificationemailtext" text DEFAULT NULL, "repatriation_unknownownernotificationemailtext" text DEFAULT NULL, "clientreportccemailaddress" text DEFAULT NULL, "destructioncertificateaddresstext" text DEFAULT NULL, "destructioncertificatedocumentcontroltext" text DEFAULT NULL, "foreignassetccemailaddress" text DEFAULT NULL, "repatassetccemailaddress" text DEFAULT NULL, "invoicefootertext" text DEFAULT NULL, "statementfootertext" text DEFAULT NULL, "instockassetreporterroremailaddress" text DEFAULT NULL, "reporterroremailtext" text DEFAULT NULL, "clientinvoiceccemailaddress" text DEFAULT NULL, "clientinvoiceapprovalexceededemailtext" text DEFAULT NULL, "clientinvoiceapprovalwarningemailtext" text DEFAULT NULL, "clientinvoiceemailtext" text DEFAULT NULL, "clientinvoicedefaultcreditdays" integer DEFAULT NULL, "clientstatementemailtext" text DEFAULT NULL, "asseteventreporterroremailaddress" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        "usp_saveconfig_reporttext"."configid" := (SELECT min(c."configid") FROM dbo."config" c);
+    END IF;
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."config" AS t ("disposal_summaryemailtext", "disposal_summaryintrotext", "foreignasset_consignmentclientemailtext", "foreignasset_originatorclientemailtext", "repatriation_consignmentclientemailtext", "repatriation_consignmentclientintrotext", "triage_consignmentclientemailtext", "triage_consignmentclientintrotext", "triage_originatorclientemailtext", "triage_originatorclientintrotext", "reportaddresstext", "reportcontacttext", "reportnonconformancetext", "repatriation_ownernotificationemailtext", "repatriation_unknownownernotificationemailtext", "clientreportccemailaddress", "destructioncertificateaddresstext", "destructioncertificatedocumentcontroltext", "foreignassetccemailaddress", "repatassetccemailaddress", "invoicefootertext", "statementfootertext", "instockassetreporterroremailaddress", "reporterroremailtext", "clientinvoiceccemailaddress", "clientinvoiceapprovalexceededemailtext", "clientinvoiceapprovalwarningemailtext", "clientinvoiceemailtext", "clientinvoicedefaultcreditdays", "clientstatementemailtext", "asseteventreporterroremailaddress") VALUES ($2, $3, $4, $5, $6, $7, $8, $9, $10, $11, $12, $13, $14, $15, $16, $17, $18, $19, $20, $21, $22, $23, $24, $25, $26, $27, $28, $29, $30, $31, $32) RETURNING t."configid" INTO "usp_saveconfig_reporttext"."configid";
+    ELSE
+        UPDATE dbo."config" AS t SET "disposal_summaryemailtext" = $2, "disposal_summaryintrotext" = $3, "foreignasset_consignmentclientemailtext" = $4, "foreignasset_originatorclientemailtext" = $5, "repatriation_consignmentclientemailtext" = $6, "repatriation_consignmentclientintrotext" = $7, "triage_consignmentclientemailtext" = $8, "triage_consignmentclientintrotext" = $9, "triage_originatorclientemailtext" = $10, "triage_originatorclientintrotext" = $11, "reportaddresstext" = $12, "reportcontacttext" = $13, "reportnonconformancetext" = $14, "repatriation_ownernotificationemailtext" = $15, "repatriation_unknownownernotificationemailtext" = $16, "clientreportccemailaddress" = $17, "destructioncertificateaddresstext" = $18, "destructioncertificatedocumentcontroltext" = $19, "foreignassetccemailaddress" = $20, "repatassetccemailaddress" = $21, "invoicefootertext" = $22, "statementfootertext" = $23, "instockassetreporterroremailaddress" = $24, "reporterroremailtext" = $25, "clientinvoiceccemailaddress" = $26, "clientinvoiceapprovalexceededemailtext" = $27, "clientinvoiceapprovalwarningemailtext" = $28, "clientinvoiceemailtext" = $29, "clientinvoicedefaultcreditdays" = $30, "clientstatementemailtext" = $31, "asseteventreporterroremailaddress" = $32 WHERE t."configid" = $1;
+    END IF;
+END $$;
+
+-- Silos/Config_SMSAlertRecipientList
+CREATE TYPE dbo."usp_system_getconfig_smsalertrecipientlist_row" AS ("displayname" text, "emailaddress" text);
+CREATE FUNCTION dbo."usp_system_getconfig_smsalertrecipientlist"()
+RETURNS SETOF dbo."usp_system_getconfig_smsalertrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."displayname",
+           t."emailaddress"
+    FROM dbo."config" t
+    ORDER BY t."configid"
+$$;
+
+-- Silos/Config_SetIsDeploymentInProgress
+CREATE FUNCTION dbo."usp_system_processconfig_setisdeploymentinprogress"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_SetIsDeploymentInProgress', NULL, NULL);
+END $$;
+
+-- Silos/Config_SetIsFullValbeTroClientAssetImport
+CREATE FUNCTION dbo."usp_system_processconfig_setisfullvalbetroclientassetimport"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_SetIsFullValbeTroClientAssetImport', NULL, NULL);
+END $$;
+
+-- Silos/Config_UpdateScript
+CREATE TYPE dbo."usp_system_getconfig_updatescript_row" AS ("updatescript" text);
+CREATE FUNCTION dbo."usp_system_getconfig_updatescript"()
+RETURNS SETOF dbo."usp_system_getconfig_updatescript_row" LANGUAGE sql STABLE AS $$
+    SELECT t."updatescript"
+    FROM dbo."config" t
+    ORDER BY t."configid"
+$$;
+
+-- Silos/Config_WebStatus
+CREATE TYPE dbo."usp_system_getconfig_webstatus_row" AS ("databaseid" integer, "dbuserid" integer, "deploymentdatetime" timestamp, "forcedlogoutdatetime" timestamp, "isdeploymentinprogress" boolean, "iswebcacheexpiry" boolean, "iswebsiteoffline" boolean, "logoutnotes" text, "webuid" integer, "iscompositeactive" boolean);
+CREATE FUNCTION dbo."usp_system_getconfig_webstatus"("webuid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_system_getconfig_webstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."databaseid",
+           t."dbuserid",
+           t."deploymentdatetime",
+           t."forcedlogoutdatetime",
+           t."isdeploymentinprogress",
+           t."iswebcacheexpiry",
+           t."iswebsiteoffline",
+           t."logoutnotes",
+           t."webuid",
+           t."iscompositeactive"
+    FROM dbo."config" t
+    ORDER BY t."configid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ConsignmentClient
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ConsignmentClient_RepatAssetDecisionInProgress
+CREATE TYPE dbo."usp_getconsignmentclient_repatassetdecisioninprogress_row" AS ("clientid" integer, "consignmentclientfullname" text, "consignmentclientid" integer);
+CREATE FUNCTION dbo."usp_getconsignmentclient_repatassetdecisioninprogress"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconsignmentclient_repatassetdecisioninprogress_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."consignmentclientfullname",
+           t."consignmentclientid"
+    FROM dbo."consignmentclient" t
+    ORDER BY t."consignmentclientid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Contact
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Contact
+CREATE TYPE dbo."usp_getcontact_row" AS ("addressid" integer, "clientid" integer, "contactid" integer, "contactname" text, "department" text, "emailaddress" text, "faxno" text, "firstname" text, "isactive" boolean, "iskeycontact" boolean, "lastname" text, "mobilephone" text, "notes" text, "officephone" text, "position" text, "shortaddress" text, "titleid" integer, "isweee" boolean, "isrepatassetallownerrecipient" boolean, "isconsignmentsummaryrecipient" boolean, "isforeignassetrecipient" boolean, "isrepatassetsuggestedownerrecipient" boolean, "isinvoicerecipient" boolean, "isstatementapprovalrecipient" boolean);
+CREATE FUNCTION dbo."usp_getcontact"("contactid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getcontact_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addressid",
+           t."clientid",
+           t."contactid",
+           t."contactname",
+           t."department",
+           t."emailaddress",
+           t."faxno",
+           t."firstname",
+           t."isactive",
+           t."iskeycontact",
+           t."lastname",
+           t."mobilephone",
+           t."notes",
+           t."officephone",
+           t."position",
+           t."shortaddress",
+           t."titleid",
+           t."isweee",
+           t."isrepatassetallownerrecipient",
+           t."isconsignmentsummaryrecipient",
+           t."isforeignassetrecipient",
+           t."isrepatassetsuggestedownerrecipient",
+           t."isinvoicerecipient",
+           t."isstatementapprovalrecipient"
+    FROM dbo."contact" t
+    WHERE ($1 IS NULL OR t."contactid" = $1)
+    ORDER BY t."contactid"
+$$;
+
+-- Silos/Contact
+CREATE FUNCTION dbo."usp_savecontact"("addressid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "contactid" integer DEFAULT NULL, "department" text DEFAULT NULL, "emailaddress" text DEFAULT NULL, "faxno" text DEFAULT NULL, "firstname" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "iskeycontact" boolean DEFAULT NULL, "lastname" text DEFAULT NULL, "mobilephone" text DEFAULT NULL, "notes" text DEFAULT NULL, "officephone" text DEFAULT NULL, "position" text DEFAULT NULL, "titleid" integer DEFAULT NULL, "isweee" boolean DEFAULT NULL, "isrepatassetallownerrecipient" boolean DEFAULT NULL, "isconsignmentsummaryrecipient" boolean DEFAULT NULL, "isforeignassetrecipient" boolean DEFAULT NULL, "isrepatassetsuggestedownerrecipient" boolean DEFAULT NULL, "isinvoicerecipient" boolean DEFAULT NULL, "isstatementapprovalrecipient" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."contact" AS t ("addressid", "clientid", "department", "emailaddress", "faxno", "firstname", "isactive", "iskeycontact", "lastname", "mobilephone", "notes", "officephone", "position", "titleid", "isweee", "isrepatassetallownerrecipient", "isconsignmentsummaryrecipient", "isforeignassetrecipient", "isrepatassetsuggestedownerrecipient", "isinvoicerecipient", "isstatementapprovalrecipient") VALUES ($1, $2, $4, $5, $6, $7, coalesce($8, false), coalesce($9, false), $10, $11, $12, $13, $14, $15, coalesce($16, false), coalesce($17, false), coalesce($18, false), coalesce($19, false), coalesce($20, false), coalesce($21, false), coalesce($22, false)) RETURNING t."contactid" INTO "usp_savecontact"."contactid";
+    ELSE
+        UPDATE dbo."contact" AS t SET "addressid" = $1, "clientid" = $2, "department" = $4, "emailaddress" = $5, "faxno" = $6, "firstname" = $7, "isactive" = coalesce($8, false), "iskeycontact" = coalesce($9, false), "lastname" = $10, "mobilephone" = $11, "notes" = $12, "officephone" = $13, "position" = $14, "titleid" = $15, "isweee" = coalesce($16, false), "isrepatassetallownerrecipient" = coalesce($17, false), "isconsignmentsummaryrecipient" = coalesce($18, false), "isforeignassetrecipient" = coalesce($19, false), "isrepatassetsuggestedownerrecipient" = coalesce($20, false), "isinvoicerecipient" = coalesce($21, false), "isstatementapprovalrecipient" = coalesce($22, false) WHERE t."contactid" = $3;
+    END IF;
+END $$;
+
+-- Silos/Contact
+CREATE FUNCTION dbo."usp_deletecontact"("contactid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."contact" t WHERE t."contactid" = $1;
+END $$;
+
+-- Silos/Contact_InvoiceRecipientList
+CREATE TYPE dbo."usp_getcontact_invoicerecipientlist_row" AS ("clientid" integer, "contactname" text, "emailaddress" text, "iscc" boolean);
+CREATE FUNCTION dbo."usp_getcontact_invoicerecipientlist"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getcontact_invoicerecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."contactname",
+           t."emailaddress",
+           t."iscc"
+    FROM dbo."contact" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."contactid"
+$$;
+
+-- Silos/Contact_List
+CREATE TYPE dbo."usp_getcontact_list_row" AS ("addressid" integer, "clientid" integer, "contactid" integer, "department" text, "emailaddress" text, "faxno" text, "firstname" text, "isactive" boolean, "iskeycontact" boolean, "lastname" text, "mobilephone" text, "notes" text, "officephone" text, "position" text, "shortaddress" text, "titleid" integer, "contactname" text, "shortnotes" text, "isweee" boolean, "isrepatassetallownerrecipient" boolean, "isconsignmentsummaryrecipient" boolean, "isforeignassetrecipient" boolean, "isrepatassetsuggestedownerrecipient" boolean, "isinvoicerecipient" boolean, "isstatementapprovalrecipient" boolean);
+CREATE FUNCTION dbo."usp_getcontact_list"("clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getcontact_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addressid",
+           t."clientid",
+           t."contactid",
+           t."department",
+           t."emailaddress",
+           t."faxno",
+           t."firstname",
+           t."isactive",
+           t."iskeycontact",
+           t."lastname",
+           t."mobilephone",
+           t."notes",
+           t."officephone",
+           t."position",
+           t."shortaddress",
+           t."titleid",
+           t."contactname",
+           t."shortnotes",
+           t."isweee",
+           t."isrepatassetallownerrecipient",
+           t."isconsignmentsummaryrecipient",
+           t."isforeignassetrecipient",
+           t."isrepatassetsuggestedownerrecipient",
+           t."isinvoicerecipient",
+           t."isstatementapprovalrecipient"
+    FROM dbo."contact" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+      AND (NOT coalesce($2, false) OR t."isactive")
+    ORDER BY t."contactid"
+$$;
+
+-- Silos/Contact_RepatAssetAllOwnerRecipientList
+CREATE TYPE dbo."usp_getcontact_repatassetallownerrecipientlist_row" AS ("clientname" text, "contactname" text, "emailaddress" text, "contactid" integer, "clientid" integer);
+CREATE FUNCTION dbo."usp_getcontact_repatassetallownerrecipientlist"()
+RETURNS SETOF dbo."usp_getcontact_repatassetallownerrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."contactname",
+           t."emailaddress",
+           t."contactid",
+           t."clientid"
+    FROM dbo."contact" t
+    ORDER BY t."contactid"
+$$;
+
+-- Silos/Contact_SimpleList
+CREATE TYPE dbo."usp_getcontact_simplelist_row" AS ("contactid" integer, "contactname" text, "isactive" boolean, "isstatementapprovalrecipient" boolean, "clientid" integer);
+CREATE FUNCTION dbo."usp_getcontact_simplelist"("isactive" boolean DEFAULT NULL, "isstatementapprovalrecipient" boolean DEFAULT NULL, "clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getcontact_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."contactid",
+           t."contactname",
+           t."isactive",
+           t."isstatementapprovalrecipient",
+           t."clientid"
+    FROM dbo."contact" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+      AND (NOT coalesce($2, false) OR t."isstatementapprovalrecipient")
+      AND ($3 IS NULL OR t."clientid" = $3)
+    ORDER BY t."contactid"
+$$;
+
+-- Silos/Contact_StatementApprovalContactList
+CREATE TYPE dbo."usp_getcontact_statementapprovalcontactlist_row" AS ("clientid" integer, "contactname" text, "emailaddress" text, "iscc" boolean, "isstatementapprovalexceeded" boolean);
+CREATE FUNCTION dbo."usp_getcontact_statementapprovalcontactlist"("clientid" integer DEFAULT NULL, "isstatementapprovalexceeded" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getcontact_statementapprovalcontactlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."contactname",
+           t."emailaddress",
+           t."iscc",
+           t."isstatementapprovalexceeded"
+    FROM dbo."contact" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."contactid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ConveyorAsset
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ConveyorAsset
+CREATE TYPE dbo."usp_getconveyorasset_row" AS ("conveyorassetid" integer, "errormessage" text, "warningmessage" text, "laneno" text);
+CREATE FUNCTION dbo."usp_getconveyorasset"("conveyorassetid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconveyorasset_row" LANGUAGE sql STABLE AS $$
+    SELECT t."conveyorassetid",
+           t."errormessage",
+           t."warningmessage",
+           t."laneno"
+    FROM dbo."conveyorasset" t
+    WHERE ($1 IS NULL OR t."conveyorassetid" = $1)
+    ORDER BY t."conveyorassetid"
+$$;
+
+-- Silos/ConveyorAsset_List
+CREATE TYPE dbo."usp_getconveyorasset_list_row" AS ("addeddatetime" timestamp, "assetserialno" text, "conveyorassetid" integer, "conveyorstatusname" text, "filterconveyorstatusid" integer, "isnotsuccess" boolean, "laneno" text, "modename" text, "shorterrormessage" text, "shortwarningmessage" text, "trafficlightid" integer, "uniqueidentifier" text);
+CREATE FUNCTION dbo."usp_getconveyorasset_list"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "filterconveyorstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconveyorasset_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addeddatetime",
+           t."assetserialno",
+           t."conveyorassetid",
+           t."conveyorstatusname",
+           t."filterconveyorstatusid",
+           t."isnotsuccess",
+           t."laneno",
+           t."modename",
+           t."shorterrormessage",
+           t."shortwarningmessage",
+           t."trafficlightid",
+           t."uniqueidentifier"
+    FROM dbo."conveyorasset" t
+    ORDER BY t."conveyorassetid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ConveyorLane
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ConveyorLane
+CREATE TYPE dbo."usp_getconveyorlane_row" AS ("conveyorlaneid" integer, "laneno" text, "iserror" boolean, "isotheroutput" boolean, "isotherowner" boolean, "isworkreqatcheckin" boolean, "isunknownowner" boolean, "isdisposal" boolean, "isforeignassetorunknown" boolean, "isquarantineorstorage" boolean, "istriagerefubishment" boolean, "isthn" boolean);
+CREATE FUNCTION dbo."usp_getconveyorlane"("conveyorlaneid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconveyorlane_row" LANGUAGE sql STABLE AS $$
+    SELECT t."conveyorlaneid",
+           t."laneno",
+           t."iserror",
+           t."isotheroutput",
+           t."isotherowner",
+           t."isworkreqatcheckin",
+           t."isunknownowner",
+           t."isdisposal",
+           t."isforeignassetorunknown",
+           t."isquarantineorstorage",
+           t."istriagerefubishment",
+           t."isthn"
+    FROM dbo."conveyorlane" t
+    WHERE ($1 IS NULL OR t."conveyorlaneid" = $1)
+    ORDER BY t."conveyorlaneid"
+$$;
+
+-- Silos/ConveyorLane
+CREATE FUNCTION dbo."usp_saveconveyorlane"(INOUT "conveyorlaneid" integer DEFAULT NULL, "iserror" boolean DEFAULT NULL, "isotheroutput" boolean DEFAULT NULL, "isotherowner" boolean DEFAULT NULL, "isworkreqatcheckin" boolean DEFAULT NULL, "isunknownowner" boolean DEFAULT NULL, "isdisposal" boolean DEFAULT NULL, "isforeignassetorunknown" boolean DEFAULT NULL, "isquarantineorstorage" boolean DEFAULT NULL, "istriagerefubishment" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."conveyorlane" AS t ("iserror", "isotheroutput", "isotherowner", "isworkreqatcheckin", "isunknownowner", "isdisposal", "isforeignassetorunknown", "isquarantineorstorage", "istriagerefubishment") VALUES (coalesce($2, false), coalesce($3, false), coalesce($4, false), coalesce($5, false), coalesce($6, false), coalesce($7, false), coalesce($8, false), coalesce($9, false), coalesce($10, false)) RETURNING t."conveyorlaneid" INTO "usp_saveconveyorlane"."conveyorlaneid";
+    ELSE
+        UPDATE dbo."conveyorlane" AS t SET "iserror" = coalesce($2, false), "isotheroutput" = coalesce($3, false), "isotherowner" = coalesce($4, false), "isworkreqatcheckin" = coalesce($5, false), "isunknownowner" = coalesce($6, false), "isdisposal" = coalesce($7, false), "isforeignassetorunknown" = coalesce($8, false), "isquarantineorstorage" = coalesce($9, false), "istriagerefubishment" = coalesce($10, false) WHERE t."conveyorlaneid" = $1;
+    END IF;
+END $$;
+
+-- Silos/ConveyorLane_ByAssetSerialNo
+CREATE FUNCTION dbo."usp_processconveyorlane_byassetserialno"("assetserialno" text DEFAULT NULL, "uniqueidentifier" text DEFAULT NULL, INOUT "conveyorassetid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConveyorLane_ByAssetSerialNo', NULL, '@AssetSerialNo=' || coalesce($1::text, 'NULL') || ', ' || '@UniqueIdentifier=' || coalesce($2::text, 'NULL') || ', ' || '@ConveyorAssetID=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- Silos/ConveyorLane_List
+CREATE TYPE dbo."usp_getconveyorlane_list_row" AS ("conveyorlaneid" integer, "iserror" boolean, "isotheroutput" boolean, "isotherowner" boolean, "isworkreqatcheckin" boolean, "laneno" text, "isunknownowner" boolean, "isdisposal" boolean, "isforeignassetorunknown" boolean, "isquarantineorstorage" boolean, "istriagerefubishment" boolean);
+CREATE FUNCTION dbo."usp_getconveyorlane_list"("iserror" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconveyorlane_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."conveyorlaneid",
+           t."iserror",
+           t."isotheroutput",
+           t."isotherowner",
+           t."isworkreqatcheckin",
+           t."laneno",
+           t."isunknownowner",
+           t."isdisposal",
+           t."isforeignassetorunknown",
+           t."isquarantineorstorage",
+           t."istriagerefubishment"
+    FROM dbo."conveyorlane" t
+    WHERE (NOT coalesce($1, false) OR t."iserror")
+    ORDER BY t."conveyorlaneid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ConveyorLaneOwnerClient
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ConveyorLaneOwnerClient
+CREATE TYPE dbo."usp_getconveyorlaneownerclient_row" AS ("addedtext" text, "conveyorlaneid" integer, "conveyorlaneownerclientid" integer, "ownerclientid" integer);
+CREATE FUNCTION dbo."usp_getconveyorlaneownerclient"()
+RETURNS SETOF dbo."usp_getconveyorlaneownerclient_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."conveyorlaneid",
+           t."conveyorlaneownerclientid",
+           t."ownerclientid"
+    FROM dbo."conveyorlaneownerclient" t
+    ORDER BY t."conveyorlaneownerclientid"
+$$;
+
+-- Silos/ConveyorLaneOwnerClient
+CREATE FUNCTION dbo."usp_saveconveyorlaneownerclient"("conveyorlaneid" integer DEFAULT NULL, INOUT "conveyorlaneownerclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."conveyorlaneownerclient" AS t ("conveyorlaneid", "ownerclientid") VALUES ($1, $3) RETURNING t."conveyorlaneownerclientid" INTO "usp_saveconveyorlaneownerclient"."conveyorlaneownerclientid";
+    ELSE
+        UPDATE dbo."conveyorlaneownerclient" AS t SET "conveyorlaneid" = $1, "ownerclientid" = $3 WHERE t."conveyorlaneownerclientid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ConveyorLaneOwnerClient
+CREATE FUNCTION dbo."usp_deleteconveyorlaneownerclient"("conveyorlaneownerclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."conveyorlaneownerclient" t WHERE t."conveyorlaneownerclientid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ConveyorMode
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ConveyorMode
+CREATE TYPE dbo."usp_getconveyormode_row" AS ("conveyormodeid" integer, "ischeckin" boolean, "ispostcheckinresort" boolean, "modename" text, "isdispatchpick" boolean, "isstocktakeresort" boolean, "isconveyoroutput" boolean, "isdispatchpalletresort" boolean);
+CREATE FUNCTION dbo."usp_getconveyormode"("conveyormodeid" integer DEFAULT NULL, "isconveyoroutput" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconveyormode_row" LANGUAGE sql STABLE AS $$
+    SELECT t."conveyormodeid",
+           t."ischeckin",
+           t."ispostcheckinresort",
+           t."modename",
+           t."isdispatchpick",
+           t."isstocktakeresort",
+           t."isconveyoroutput",
+           t."isdispatchpalletresort"
+    FROM dbo."conveyormode" t
+    WHERE ($1 IS NULL OR t."conveyormodeid" = $1)
+    ORDER BY t."conveyormodeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ConveyorOutput
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ConveyorOutput
+CREATE TYPE dbo."usp_getconveyoroutput_row" AS ("assetcount" integer, "assetmodelname" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "conveyorlaneid" integer, "failurecategoryname" text, "id" integer, "modelgroupname" text, "ownerclientname" text, "returnreasonname" text, "servicecontractname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "dispatchorderno" integer, "conveyormodeid" integer, "trafficlightid" integer, "workflowtypename" text);
+CREATE FUNCTION dbo."usp_getconveyoroutput"("stockcagestocklocationid" integer DEFAULT NULL, "conveyormodeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconveyoroutput_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcount",
+           t."assetmodelname",
+           t."assetstatusname",
+           t."assettypename",
+           t."consignmentclientname",
+           t."conveyorlaneid",
+           t."failurecategoryname",
+           t."id",
+           t."modelgroupname",
+           t."ownerclientname",
+           t."returnreasonname",
+           t."servicecontractname",
+           t."stockcagestocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
+           t."dispatchorderno",
+           t."conveyormodeid",
+           t."trafficlightid",
+           t."workflowtypename"
+    FROM dbo."conveyoroutput" t
+    ORDER BY t."conveyoroutputid"
+$$;
+
+-- Silos/ConveyorOutput
+CREATE FUNCTION dbo."usp_saveconveyoroutput"("conveyorlaneid" integer DEFAULT NULL, INOUT "id" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."conveyoroutput" ("conveyorlaneid", "id") VALUES ($1, $2);
+END $$;
+
+-- Silos/ConveyorOutput_ByStockCageStockLocationID
+CREATE TYPE dbo."usp_getconveyoroutput_bystockcagestocklocationid_row" AS ("dispatchorderid" integer, "dispatchorderno" integer, "stockcagestocklocationid" integer);
+CREATE FUNCTION dbo."usp_getconveyoroutput_bystockcagestocklocationid"("stockcagestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconveyoroutput_bystockcagestocklocationid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchorderid",
+           t."dispatchorderno",
+           t."stockcagestocklocationid"
+    FROM dbo."conveyoroutput" t
+    ORDER BY t."conveyoroutputid"
+$$;
+
+-- Silos/ConveyorOutput_Refresh
+CREATE FUNCTION dbo."usp_processconveyoroutput_refresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConveyorOutput_Refresh', NULL, NULL);
+END $$;
+
+-- Silos/ConveyorOutput_StockCageStockLocationName
+CREATE TYPE dbo."usp_getconveyoroutput_stockcagestocklocationname_row" AS ("stockcagestocklocationid" integer, "fullstockcagestocklocationname" text, "conveyormodeid" integer, "stockcagestocklocationname" text, "stocktakestocklocationid" integer);
+CREATE FUNCTION dbo."usp_getconveyoroutput_stockcagestocklocationname"("conveyormodeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconveyoroutput_stockcagestocklocationname_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stockcagestocklocationid",
+           t."fullstockcagestocklocationname",
+           t."conveyormodeid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
+           t."stocktakestocklocationid"
+    FROM dbo."conveyoroutput" t
+    ORDER BY t."conveyoroutputid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ConveyorStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ConveyorStatus
+CREATE TYPE dbo."usp_getconveyorstatus_row" AS ("conveyorstatusid" integer, "conveyorstatusname" text);
+CREATE FUNCTION dbo."usp_getconveyorstatus"()
+RETURNS SETOF dbo."usp_getconveyorstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."conveyorstatusid",
+           t."conveyorstatusname"
+    FROM dbo."conveyorstatus" t
+    ORDER BY t."conveyorstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DBSchedule
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DBSchedule
+CREATE TYPE dbo."usp_system_getdbschedule_row" AS ("iscancelonerror" boolean, "masterscheduleid" integer, "scheduleid" integer, "schedulename" text, "schedulerid" integer);
+CREATE FUNCTION dbo."usp_system_getdbschedule"("scheduleid" integer DEFAULT NULL, "schedulerid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_system_getdbschedule_row" LANGUAGE sql STABLE AS $$
+    SELECT t."iscancelonerror",
+           t."masterscheduleid",
+           t."scheduleid",
+           t."schedulename",
+           t."schedulerid"
+    FROM dbo."dbschedule" t
+    WHERE ($1 IS NULL OR t."scheduleid" = $1)
+    ORDER BY t."dbscheduleid"
+$$;
+
+-- Silos/DBSchedule_Cancel
+CREATE FUNCTION dbo."usp_system_processdbschedule_cancel"("scheduledatetime" timestamp DEFAULT NULL, "scheduleid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessDBSchedule_Cancel', NULL, '@ScheduleDateTime=' || coalesce($1::text, 'NULL') || ', ' || '@ScheduleID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/DBSchedule_Immediate
+CREATE FUNCTION dbo."usp_system_processdbschedule_immediate"("jobdefid" integer DEFAULT NULL, "parametertext" text DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessDBSchedule_Immediate', NULL, '@JobDefID=' || coalesce($1::text, 'NULL') || ', ' || '@ParameterText=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DBScheduleJob
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DBScheduleJob
+CREATE TYPE dbo."usp_system_getdbschedulejob_row" AS ("adminname" text, "appid" integer, "appnamespace" text, "backupcontainername" text, "backupfilefolder" text, "displayname" text, "fromdatabasename" text, "fromservername" text, "fromservershortname" text, "haseventlog" boolean, "isfromazure" boolean, "isimmediate" boolean, "isliveserver" boolean, "isnotifyalertemail" boolean, "isnotifyuseremail" boolean, "istoazure" boolean, "istodevdatabase" boolean, "jobdatabaseid" integer, "jobdefid" integer, "jobdisplayname" text, "jobid" integer, "jobname" text, "operationsubtypeid" integer, "operationsubtypename" text, "operationtypeid" integer, "operationtypename" text, "parametertext" text, "procname" text, "requestedbyemailaddress" text, "requestedbyuid" integer, "requesteddatetime" timestamp, "todatabasename" text, "toservername" text, "toservershortname" text, "requestedbyuserdisplayname" text, "blackouttimefrom" text, "blackouttimeto" text, "schedulerid" integer, "blockeduntildatetime" timestamp, "overridequerytimeout" text, "dailybackupretentiondays" integer, "hourlybackupretentiondays" integer, "monthlybackupretentiondays" integer);
+CREATE FUNCTION dbo."usp_system_getdbschedulejob"("haseventlog" boolean DEFAULT NULL, "jobdefid" integer DEFAULT NULL, "jobid" integer DEFAULT NULL, "schedulerid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_system_getdbschedulejob_row" LANGUAGE sql STABLE AS $$
+    SELECT t."adminname",
+           t."appid",
+           t."appnamespace",
+           t."backupcontainername",
+           t."backupfilefolder",
+           t."displayname",
+           t."fromdatabasename",
+           t."fromservername",
+           t."fromservershortname",
+           t."haseventlog",
+           t."isfromazure",
+           t."isimmediate",
+           t."isliveserver",
+           t."isnotifyalertemail",
+           t."isnotifyuseremail",
+           t."istoazure",
+           t."istodevdatabase",
+           t."jobdatabaseid",
+           t."jobdefid",
+           t."jobdisplayname",
+           t."jobid",
+           t."jobname",
+           t."operationsubtypeid",
+           t."operationsubtypename",
+           t."operationtypeid",
+           t."operationtypename",
+           t."parametertext",
+           t."procname",
+           t."requestedbyemailaddress",
+           t."requestedbyuid",
+           t."requesteddatetime",
+           t."todatabasename",
+           t."toservername",
+           t."toservershortname",
+           t."requestedbyuserdisplayname",
+           t."blackouttimefrom",
+           t."blackouttimeto",
+           t."schedulerid",
+           t."blockeduntildatetime",
+           t."overridequerytimeout",
+           t."dailybackupretentiondays",
+           t."hourlybackupretentiondays",
+           t."monthlybackupretentiondays"
+    FROM dbo."dbschedulejob" t
+    WHERE ($3 IS NULL OR t."jobid" = $3)
+    ORDER BY t."dbschedulejobid"
+$$;
+
+-- Silos/DBScheduleJob_ClearBlockedUntilDateTime
+CREATE FUNCTION dbo."usp_system_processdbschedulejob_clearblockeduntildatetime"("jobid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessDBScheduleJob_ClearBlockedUntilDateTime', NULL, '@JobID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DBScheduleJob_IsBlackOutTime
+CREATE TYPE dbo."usp_system_getdbschedulejob_isblackouttime_row" AS ("isblackouttime" boolean, "jobid" integer);
+CREATE FUNCTION dbo."usp_system_getdbschedulejob_isblackouttime"("jobid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_system_getdbschedulejob_isblackouttime_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isblackouttime",
+           t."jobid"
+    FROM dbo."dbschedulejob" t
+    WHERE ($1 IS NULL OR t."jobid" = $1)
+    ORDER BY t."dbschedulejobid"
+$$;
+
+-- Silos/DBScheduleJob_Reset
+CREATE FUNCTION dbo."usp_system_processdbschedulejob_reset"("jobid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessDBScheduleJob_Reset', NULL, '@JobID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DBScheduleJob_TaskList
+CREATE TYPE dbo."usp_system_getdbschedulejob_tasklist_row" AS ("iscancelonerror" boolean, "isimmediate" boolean, "jobid" integer, "parametertext" text, "scheduledatetime" timestamp, "scheduleid" integer, "schedulename" text, "schedulerid" integer, "jobdefid" integer, "schedulername" text);
+CREATE FUNCTION dbo."usp_system_getdbschedulejob_tasklist"("schedulerid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_system_getdbschedulejob_tasklist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."iscancelonerror",
+           t."isimmediate",
+           t."jobid",
+           t."parametertext",
+           t."scheduledatetime",
+           t."scheduleid",
+           t."schedulename",
+           t."schedulerid",
+           t."jobdefid",
+           t."schedulername"
+    FROM dbo."dbschedulejob" t
+    ORDER BY t."dbschedulejobid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DBScheduleJobTable
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DBScheduleJobTable
+CREATE FUNCTION dbo."usp_system_getdbschedulejobtable"()
+RETURNS SETOF dbo."dbschedulejobtable" LANGUAGE sql STABLE AS $$
+    SELECT t.* FROM dbo."dbschedulejobtable" t
+    ORDER BY t."dbschedulejobtableid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DBScheduler
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DBScheduler
+CREATE TYPE dbo."usp_system_getdbscheduler_row" AS ("databaseid" integer, "databasename" text, "databaseservername" text, "schedulerid" integer, "schedulerservername" text, "schedulername" text);
+CREATE FUNCTION dbo."usp_system_getdbscheduler"("schedulername" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_system_getdbscheduler_row" LANGUAGE sql STABLE AS $$
+    SELECT t."databaseid",
+           t."databasename",
+           t."databaseservername",
+           t."schedulerid",
+           t."schedulerservername",
+           t."schedulername"
+    FROM dbo."dbscheduler" t
+    ORDER BY t."dbschedulerid"
+$$;
+
+-- Silos/DBScheduler_List
+CREATE TYPE dbo."usp_system_getdbscheduler_list_row" AS ("databaseid" integer, "databasename" text, "databaseservername" text, "schedulerid" integer, "schedulerservername" text, "schedulername" text);
+CREATE FUNCTION dbo."usp_system_getdbscheduler_list"()
+RETURNS SETOF dbo."usp_system_getdbscheduler_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."databaseid",
+           t."databasename",
+           t."databaseservername",
+           t."schedulerid",
+           t."schedulerservername",
+           t."schedulername"
+    FROM dbo."dbscheduler" t
+    ORDER BY t."dbschedulerid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DBUser
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DBUser_ClearPasswordReset
+CREATE FUNCTION dbo."usp_system_processdbuser_clearpasswordreset"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessDBUser_ClearPasswordReset', NULL, NULL);
+END $$;
+
+-- Silos/DBUser_SimpleList
+CREATE TYPE dbo."usp_getdbuser_simplelist_row" AS ("dbuserid" integer, "isactive" boolean, "userinitials" text, "userroleid" integer, "isinternal" boolean, "userdisplayname" text, "isnotclientinternal" boolean);
+CREATE FUNCTION dbo."usp_getdbuser_simplelist"("isactive" boolean DEFAULT NULL, "userroleid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isnotclientinternal" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdbuser_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dbuserid",
+           t."isactive",
+           t."userinitials",
+           t."userroleid",
+           t."isinternal",
+           t."userdisplayname",
+           t."isnotclientinternal"
+    FROM dbo."dbuser" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+      AND ($2 IS NULL OR t."userroleid" = $2)
+    ORDER BY t."dbuserid"
+$$;
+
+-- Silos/DBUser_StatementLimitExceededList
+CREATE TYPE dbo."usp_getdbuser_statementlimitexceededlist_row" AS ("displayname" text, "emailaddress" text);
+CREATE FUNCTION dbo."usp_getdbuser_statementlimitexceededlist"()
+RETURNS SETOF dbo."usp_getdbuser_statementlimitexceededlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."displayname",
+           t."emailaddress"
+    FROM dbo."dbuser" t
+    ORDER BY t."dbuserid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DBUserPassword
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- DBUserPermission
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- DBUserRoleSecurity
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- DBUserRole
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DBUserRole_SimpleList
+CREATE TYPE dbo."usp_getdbuserrole_simplelist_row" AS ("isautocollapsefilterpanel" boolean, "isautocollapseleftmenu" boolean, "iswindowsuser" boolean, "userroleid" integer);
+CREATE FUNCTION dbo."usp_getdbuserrole_simplelist"("userroleid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdbuserrole_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isautocollapsefilterpanel",
+           t."isautocollapseleftmenu",
+           t."iswindowsuser",
+           t."userroleid"
+    FROM dbo."dbuserrole" t
+    WHERE ($1 IS NULL OR t."userroleid" = $1)
+    ORDER BY t."userroleid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DatabaseBackup
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DatabaseBackup
+CREATE FUNCTION dbo."usp_admin_processdatabasebackup"("databasebackupfilename" text DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_Admin_ProcessDatabaseBackup', NULL, '@DatabaseBackupFileName=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DayOfWeek
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DayOfWeek
+CREATE TYPE dbo."usp_system_getdayofweek_row" AS ("dayofweekid" integer, "dayofweekname" text, "sortorder" integer);
+CREATE FUNCTION dbo."usp_system_getdayofweek"()
+RETURNS SETOF dbo."usp_system_getdayofweek_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dayofweekid",
+           t."dayofweekname",
+           t."sortorder"
+    FROM dbo."dayofweek" t
+    ORDER BY t."dayofweekid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DebitCreditInvoiceLineType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DebitCreditInvoiceLineType
+CREATE TYPE dbo."usp_getdebitcreditinvoicelinetype_row" AS ("debitcreditinvoicelinetypeid" integer, "invoicetypeid" integer, "isncrrefreq" boolean, "linetypename" text, "nominalcodeid" integer);
+CREATE FUNCTION dbo."usp_getdebitcreditinvoicelinetype"("debitcreditinvoicelinetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."debitcreditinvoicelinetypeid",
+           t."invoicetypeid",
+           t."isncrrefreq",
+           t."linetypename",
+           t."nominalcodeid"
+    FROM dbo."debitcreditinvoicelinetype" t
+    WHERE ($1 IS NULL OR t."debitcreditinvoicelinetypeid" = $1)
+    ORDER BY t."debitcreditinvoicelinetypeid"
+$$;
+
+-- Silos/DebitCreditInvoiceLineType
+CREATE FUNCTION dbo."usp_savedebitcreditinvoicelinetype"(INOUT "debitcreditinvoicelinetypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "isncrrefreq" boolean DEFAULT NULL, "linetypename" text DEFAULT NULL, "nominalcodeid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."debitcreditinvoicelinetype" AS t ("invoicetypeid", "isncrrefreq", "linetypename", "nominalcodeid") VALUES ($2, coalesce($3, false), $4, $5) RETURNING t."debitcreditinvoicelinetypeid" INTO "usp_savedebitcreditinvoicelinetype"."debitcreditinvoicelinetypeid";
+    ELSE
+        UPDATE dbo."debitcreditinvoicelinetype" AS t SET "invoicetypeid" = $2, "isncrrefreq" = coalesce($3, false), "linetypename" = $4, "nominalcodeid" = $5 WHERE t."debitcreditinvoicelinetypeid" = $1;
+    END IF;
+END $$;
+
+-- Silos/DebitCreditInvoiceLineType
+CREATE FUNCTION dbo."usp_deletedebitcreditinvoicelinetype"("debitcreditinvoicelinetypeid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."debitcreditinvoicelinetype" t WHERE t."debitcreditinvoicelinetypeid" = $1;
+END $$;
+
+-- Silos/DebitCreditInvoiceLineType_List
+CREATE TYPE dbo."usp_getdebitcreditinvoicelinetype_list_row" AS ("debitcreditinvoicelinetypeid" integer, "invoicetypeid" integer, "invoicetypename" text, "isncrrefreq" boolean, "lastupdatedbyuserinitals" text, "linetypename" text, "sortorder" integer, "nominalcode" text, "lastupdateddatetime" timestamp);
+CREATE FUNCTION dbo."usp_getdebitcreditinvoicelinetype_list"("invoicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."debitcreditinvoicelinetypeid",
+           t."invoicetypeid",
+           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
+           t."isncrrefreq",
+           t."lastupdatedbyuserinitals",
+           t."linetypename",
+           t."sortorder",
+           t."nominalcode",
+           t."lastupdateddatetime"
+    FROM dbo."debitcreditinvoicelinetype" t
+    WHERE ($1 IS NULL OR t."invoicetypeid" = $1)
+    ORDER BY t."debitcreditinvoicelinetypeid"
+$$;
+
+-- Silos/DebitCreditInvoiceLineType_SimpleList
+CREATE TYPE dbo."usp_getdebitcreditinvoicelinetype_simplelist_row" AS ("debitcreditinvoicelinetypeid" integer, "iscredit" boolean, "isdebit" boolean, "linetypename" text, "isncrrefreq" boolean);
+CREATE FUNCTION dbo."usp_getdebitcreditinvoicelinetype_simplelist"("debitcreditinvoicelinetypeid" integer DEFAULT NULL, "iscredit" boolean DEFAULT NULL, "isdebit" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."debitcreditinvoicelinetypeid",
+           t."iscredit",
+           t."isdebit",
+           t."linetypename",
+           t."isncrrefreq"
+    FROM dbo."debitcreditinvoicelinetype" t
+    WHERE ($1 IS NULL OR t."debitcreditinvoicelinetypeid" = $1)
+    ORDER BY t."debitcreditinvoicelinetypeid"
+$$;
+
+-- Silos/DebitCreditInvoiceLineType_SortOrder
+CREATE FUNCTION dbo."usp_savedebitcreditinvoicelinetype_sortorder"(INOUT "debitcreditinvoicelinetypeid" integer DEFAULT NULL, "sortorder" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."debitcreditinvoicelinetype" AS t ("sortorder") VALUES ($2) RETURNING t."debitcreditinvoicelinetypeid" INTO "usp_savedebitcreditinvoicelinetype_sortorder"."debitcreditinvoicelinetypeid";
+    ELSE
+        UPDATE dbo."debitcreditinvoicelinetype" AS t SET "sortorder" = $2 WHERE t."debitcreditinvoicelinetypeid" = $1;
+    END IF;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DestructionApprovalImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DestructionApprovalImport_Delete
+CREATE FUNCTION dbo."usp_processdestructionapprovalimport_delete"("consignmentclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."destructionapprovalimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."consignmentclientid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApprovalImport_Delete', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DestructionApprovalImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processdestructionapprovalimport_deleteinvalid"("consignmentclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."destructionapprovalimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."consignmentclientid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApprovalImport_DeleteInvalid', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DestructionApprovalImport_Validate
+CREATE FUNCTION dbo."usp_processdestructionapprovalimport_validate"("consignmentclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApprovalImport_Validate', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DestructionApproval
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DestructionApproval_Commit
+CREATE FUNCTION dbo."usp_processdestructionapproval_commit"("consignmentclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApproval_Commit', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DestructionApproval_InvalidImport
+CREATE TYPE dbo."usp_getdestructionapproval_invalidimport_row" AS ("assetserialno" text, "consignmentclientid" integer, "destructionapprovalimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
+CREATE FUNCTION dbo."usp_getdestructionapproval_invalidimport"("consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdestructionapproval_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."consignmentclientid",
+           t."destructionapprovalimportid",
+           t."errormessage",
+           t."rowno",
+           t."shorterrormessage"
+    FROM dbo."destructionapproval" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+    ORDER BY t."destructionapprovalid"
+$$;
+
+-- Silos/DestructionApproval_ValidImport
+CREATE TYPE dbo."usp_getdestructionapproval_validimport_row" AS ("assetserialno" text, "consignmentclientid" integer, "destructionapprovalimportid" integer, "rowno" integer);
+CREATE FUNCTION dbo."usp_getdestructionapproval_validimport"("consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdestructionapproval_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."consignmentclientid",
+           t."destructionapprovalimportid",
+           t."rowno"
+    FROM dbo."destructionapproval" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+    ORDER BY t."destructionapprovalid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DestructionCertificate
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DestructionCertificate
+CREATE TYPE dbo."usp_getdestructioncertificate_row" AS ("assetqty" integer, "assettypename" text, "certificateno" integer, "certificatenotext" text, "consignmentclientmainphoneno" text, "consignmentclientname" text, "destroyeddate" date, "destructioncertificateid" integer, "documentcontroltext" text, "ewccode" text, "signatureimage" bytea, "weeecontactname" text, "weeecontactposition" text, "weight" numeric, "consignmentclientfulladdress" text, "signedtext" text, "signedbyuserdisplayname" text, "weighttext" text, "issigned" boolean, "assetfilerefid" integer, "certificatefilerefid" integer, "certificatefilenameprefix" text, "isunsigned" boolean, "destructioncertificatestatusname" text, "trafficlightid" integer, "isweee" boolean, "permitno" text);
+CREATE FUNCTION dbo."usp_getdestructioncertificate"("destructioncertificateid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdestructioncertificate_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetqty",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."certificateno",
+           t."certificatenotext",
+           t."consignmentclientmainphoneno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."destroyeddate",
+           t."destructioncertificateid",
+           t."documentcontroltext",
+           t."ewccode",
+           t."signatureimage",
+           t."weeecontactname",
+           t."weeecontactposition",
+           t."weight",
+           t."consignmentclientfulladdress",
+           t."signedtext",
+           t."signedbyuserdisplayname",
+           t."weighttext",
+           t."issigned",
+           t."assetfilerefid",
+           t."certificatefilerefid",
+           t."certificatefilenameprefix",
+           t."isunsigned",
+           (SELECT x."destructioncertificatestatusname" FROM dbo."destructioncertificatestatus" x WHERE x."destructioncertificatestatusid" = t."destructioncertificatestatusid"),
+           t."trafficlightid",
+           t."isweee",
+           t."permitno"
+    FROM dbo."destructioncertificate" t
+    WHERE ($1 IS NULL OR t."destructioncertificateid" = $1)
+    ORDER BY t."destructioncertificateid"
+$$;
+
+-- Silos/DestructionCertificate
+CREATE FUNCTION dbo."usp_savedestructioncertificate"(INOUT "destructioncertificateid" integer DEFAULT NULL, "weight" numeric DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."destructioncertificate" AS t ("weight") VALUES ($2) RETURNING t."destructioncertificateid" INTO "usp_savedestructioncertificate"."destructioncertificateid";
+    ELSE
+        UPDATE dbo."destructioncertificate" AS t SET "weight" = $2 WHERE t."destructioncertificateid" = $1;
+    END IF;
+END $$;
+
+-- Silos/DestructionCertificate_AssetList
+CREATE TYPE dbo."usp_getdestructioncertificate_assetlist_row" AS ("assetserialno" text, "compositedeliverydate" date, "destroyedqty" integer, "destructioncertificateid" integer);
+CREATE FUNCTION dbo."usp_getdestructioncertificate_assetlist"("destructioncertificateid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdestructioncertificate_assetlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."compositedeliverydate",
+           t."destroyedqty",
+           t."destructioncertificateid"
+    FROM dbo."destructioncertificate" t
+    WHERE ($1 IS NULL OR t."destructioncertificateid" = $1)
+    ORDER BY t."destructioncertificateid"
+$$;
+
+-- Silos/DestructionCertificate_FileRef
+CREATE FUNCTION dbo."usp_savedestructioncertificate_fileref"("assetfilerefid" integer DEFAULT NULL, "certificatefilerefid" integer DEFAULT NULL, INOUT "destructioncertificateid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."destructioncertificate" AS t ("assetfilerefid", "certificatefilerefid") VALUES ($1, $2) RETURNING t."destructioncertificateid" INTO "usp_savedestructioncertificate_fileref"."destructioncertificateid";
+    ELSE
+        UPDATE dbo."destructioncertificate" AS t SET "assetfilerefid" = $1, "certificatefilerefid" = $2 WHERE t."destructioncertificateid" = $3;
+    END IF;
+END $$;
+
+-- Silos/DestructionCertificate_Generate
+CREATE FUNCTION dbo."usp_processdestructioncertificate_generate"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionCertificate_Generate', NULL, NULL);
+END $$;
+
+-- Silos/DestructionCertificate_List
+CREATE TYPE dbo."usp_getdestructioncertificate_list_row" AS ("assetqty" integer, "assettypeid" integer, "assettypename" text, "certificatenotext" text, "consignmentclientid" integer, "consignmentclientname" text, "destroyeddate" date, "destructioncertificateid" integer, "weight" numeric, "signedtext" text, "trafficlightid" integer, "destructioncertificatestatusname" text, "destructioncertificatestatusid" integer, "salesorderno" integer);
+CREATE FUNCTION dbo."usp_getdestructioncertificate_list"("dbsearchtext" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "destroyeddatefrom" date DEFAULT NULL, "destroyeddateto" date DEFAULT NULL, "destructioncertificatestatusid" integer DEFAULT NULL, "salesorderno" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdestructioncertificate_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetqty",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."certificatenotext",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."destroyeddate",
+           t."destructioncertificateid",
+           t."weight",
+           t."signedtext",
+           t."trafficlightid",
+           (SELECT x."destructioncertificatestatusname" FROM dbo."destructioncertificatestatus" x WHERE x."destructioncertificatestatusid" = t."destructioncertificatestatusid"),
+           t."destructioncertificatestatusid",
+           t."salesorderno"
+    FROM dbo."destructioncertificate" t
+    WHERE ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."consignmentclientid" = $3)
+    ORDER BY t."destructioncertificateid"
+$$;
+
+-- Silos/DestructionCertificate_Sign
+CREATE FUNCTION dbo."usp_processdestructioncertificate_sign"("assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "destructioncertificateid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."destructioncertificate" AS t SET "assettypeid" = coalesce($1, t."assettypeid"), "consignmentclientid" = coalesce($2, t."consignmentclientid") WHERE t."destructioncertificateid" = $4;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionCertificate_Sign', "usp_processdestructioncertificate_sign"."destructioncertificateid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($2::text, 'NULL') || ', ' || '@DBSearchText=' || coalesce($3::text, 'NULL') || ', ' || '@DestructionCertificateID=' || coalesce($4::text, 'NULL'));
+END $$;
+
+-- Silos/DestructionCertificate_WebList
+CREATE TYPE dbo."usp_getdestructioncertificate_weblist_row" AS ("assetfilerefid" integer, "assetqty" integer, "assettypeid" integer, "assettypename" text, "certificatefilerefid" integer, "certificatenotext" text, "clientid" integer, "consignmentclientid" integer, "consignmentclientname" text, "destroyeddate" date, "destructioncertificateid" integer, "signedtext" text, "trafficlightid" integer, "weight" numeric, "salesorderno" integer);
+CREATE FUNCTION dbo."usp_getdestructioncertificate_weblist"("dbsearchtext" text DEFAULT NULL, "destroyeddatefrom" date DEFAULT NULL, "destroyeddateto" date DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "salesorderno" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdestructioncertificate_weblist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetfilerefid",
+           t."assetqty",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."certificatefilerefid",
+           t."certificatenotext",
+           t."clientid",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."destroyeddate",
+           t."destructioncertificateid",
+           t."signedtext",
+           t."trafficlightid",
+           t."weight",
+           t."salesorderno"
+    FROM dbo."destructioncertificate" t
+    WHERE ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+    ORDER BY t."destructioncertificateid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DestructionCertificateStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DestructionCertificateStatus
+CREATE TYPE dbo."usp_getdestructioncertificatestatus_row" AS ("destructioncertificatestatusid" integer, "destructioncertificatestatusname" text);
+CREATE FUNCTION dbo."usp_getdestructioncertificatestatus"()
+RETURNS SETOF dbo."usp_getdestructioncertificatestatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."destructioncertificatestatusid",
+           t."destructioncertificatestatusname"
+    FROM dbo."destructioncertificatestatus" t
+    ORDER BY t."destructioncertificatestatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DestructionPermit
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DestructionPermit
+CREATE TYPE dbo."usp_getdestructionpermit_row" AS ("destructionpermitid" integer, "fromdate" date, "isweee" boolean, "permitno" text, "todate" date);
+CREATE FUNCTION dbo."usp_getdestructionpermit"()
+RETURNS SETOF dbo."usp_getdestructionpermit_row" LANGUAGE sql STABLE AS $$
+    SELECT t."destructionpermitid",
+           t."fromdate",
+           t."isweee",
+           t."permitno",
+           t."todate"
+    FROM dbo."destructionpermit" t
+    ORDER BY t."destructionpermitid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchApprovedStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchApprovedStatus
+CREATE TYPE dbo."usp_getdispatchapprovedstatus_row" AS ("dispatchapprovedstatusid" integer, "dispatchapprovedstatusname" text);
+CREATE FUNCTION dbo."usp_getdispatchapprovedstatus"()
+RETURNS SETOF dbo."usp_getdispatchapprovedstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchapprovedstatusid",
+           t."dispatchapprovedstatusname"
+    FROM dbo."dispatchapprovedstatus" t
+    ORDER BY t."dispatchapprovedstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchLoad
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchLoad
+CREATE TYPE dbo."usp_getdispatchload_row" AS ("dispatchdate" date, "dispatchloadid" integer, "drivername" text, "haulierid" integer, "loadtypeid" integer, "notes" text, "vehiclereg" text);
+CREATE FUNCTION dbo."usp_getdispatchload"("dispatchloadid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchload_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchdate",
+           t."dispatchloadid",
+           t."drivername",
+           t."haulierid",
+           t."loadtypeid",
+           t."notes",
+           t."vehiclereg"
+    FROM dbo."dispatchload" t
+    WHERE ($1 IS NULL OR t."dispatchloadid" = $1)
+    ORDER BY t."dispatchloadid"
+$$;
+
+-- Silos/DispatchLoad
+CREATE FUNCTION dbo."usp_savedispatchload"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."dispatchload" DEFAULT VALUES;
+END $$;
+
+-- Silos/DispatchLoad_Cancel
+CREATE FUNCTION dbo."usp_processdispatchload_cancel"("dispatchloadid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchLoad_Cancel', "usp_processdispatchload_cancel"."dispatchloadid", '@DispatchLoadID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DispatchLoad_Dispatch
+CREATE FUNCTION dbo."usp_processdispatchload_dispatch"("dispatchloadid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchLoad_Dispatch', "usp_processdispatchload_dispatch"."dispatchloadid", '@DispatchLoadID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DispatchLoad_List
+CREATE TYPE dbo."usp_getdispatchload_list_row" AS ("dispatchdate" date, "dispatchloadid" integer, "dispatchloadstatusname" text, "dispatchpalletcount" integer, "drivername" text, "haulierid" integer, "hauliername" text, "loadtypeid" integer, "loadtypename" text, "trafficlightid" integer, "vehiclereg" text, "haulierbookingref" text, "filterdispatchloadstatusid" integer, "dispatchloadnotext" text, "dispatchloadno" integer, "isallopen" boolean, "dispatchtoclientnametext" text, "dispatchtoshortaddress" text, "ischargeable" boolean);
+CREATE FUNCTION dbo."usp_getdispatchload_list"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchload_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchdate",
+           t."dispatchloadid",
+           t."dispatchloadstatusname",
+           t."dispatchpalletcount",
+           t."drivername",
+           t."haulierid",
+           (SELECT x."hauliername" FROM dbo."haulier" x WHERE x."haulierid" = t."haulierid"),
+           t."loadtypeid",
+           (SELECT x."loadtypename" FROM dbo."loadtype" x WHERE x."loadtypeid" = t."loadtypeid"),
+           t."trafficlightid",
+           t."vehiclereg",
+           t."haulierbookingref",
+           t."filterdispatchloadstatusid",
+           t."dispatchloadnotext",
+           t."dispatchloadno",
+           t."isallopen",
+           t."dispatchtoclientnametext",
+           t."dispatchtoshortaddress",
+           t."ischargeable"
+    FROM dbo."dispatchload" t
+    ORDER BY t."dispatchloadid"
+$$;
+
+-- Silos/DispatchLoad_SimpleList
+CREATE TYPE dbo."usp_getdispatchload_simplelist_row" AS ("dispatchloadid" integer, "dispatchloadnotext" text, "isallopen" boolean);
+CREATE FUNCTION dbo."usp_getdispatchload_simplelist"("isallopen" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchload_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchloadid",
+           t."dispatchloadnotext",
+           t."isallopen"
+    FROM dbo."dispatchload" t
+    ORDER BY t."dispatchloadid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchLoadOrder
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchLoadOrder
+CREATE TYPE dbo."usp_getdispatchloadorder_row" AS ("dispatchloadid" integer, "dispatchloadorderid" integer, "dispatchorderid" integer, "lastupdatedtext" text, "transportcost" numeric, "dispatchloadnotext" text);
+CREATE FUNCTION dbo."usp_getdispatchloadorder"("dispatchloadid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchloadorder_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchloadid",
+           t."dispatchloadorderid",
+           t."dispatchorderid",
+           t."lastupdatedtext",
+           t."transportcost",
+           t."dispatchloadnotext"
+    FROM dbo."dispatchloadorder" t
+    WHERE ($1 IS NULL OR t."dispatchloadid" = $1)
+      AND ($2 IS NULL OR t."dispatchorderid" = $2)
+    ORDER BY t."dispatchloadorderid"
+$$;
+
+-- Silos/DispatchLoadOrder
+CREATE FUNCTION dbo."usp_savedispatchloadorder"("dispatchloadid" integer DEFAULT NULL, INOUT "dispatchloadorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "transportcost" numeric DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."dispatchloadorder" AS t ("dispatchloadid", "dispatchorderid", "transportcost") VALUES ($1, $3, $4) RETURNING t."dispatchloadorderid" INTO "usp_savedispatchloadorder"."dispatchloadorderid";
+    ELSE
+        UPDATE dbo."dispatchloadorder" AS t SET "dispatchloadid" = $1, "dispatchorderid" = $3, "transportcost" = $4 WHERE t."dispatchloadorderid" = $2;
+    END IF;
+END $$;
+
+-- Silos/DispatchLoadOrder
+CREATE FUNCTION dbo."usp_deletedispatchloadorder"("dispatchloadorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."dispatchloadorder" t WHERE t."dispatchloadorderid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchLoadStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchLoadStatus
+CREATE TYPE dbo."usp_getdispatchloadstatus_row" AS ("dispatchloadstatusid" integer, "dispatchloadstatusname" text);
+CREATE FUNCTION dbo."usp_getdispatchloadstatus"()
+RETURNS SETOF dbo."usp_getdispatchloadstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchloadstatusid",
+           t."dispatchloadstatusname"
+    FROM dbo."dispatchloadstatus" t
+    ORDER BY t."dispatchloadstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchOrder
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchOrder
+CREATE TYPE dbo."usp_getdispatchorder_row" AS ("clientporef" text, "dispatchorderid" integer, "dispatchtoclientid" integer, "orderdatetime" timestamp, "dispatchordertypeid" integer, "notes" text, "consignmentclientid" integer, "dispatchorderno" integer, "dispatchorderstatusname" text, "trafficlightid" integer, "iscancelled" boolean, "dispatchordernotext" text, "dispatchtoaddressid" integer, "dispatchtofulladdress" text, "consignmentclientname" text, "dispatchtoclientname" text, "dispatchorderfilecount" integer, "issingle" boolean, "subtitletext" text, "lastdispatcheddatetime" timestamp, "totalassetcount" integer, "dispatchapprovedassetcount" integer, "dispatchedassetcount" integer, "dispatchorderimport_invalidcount" integer, "dispatchorderimport_validcount" integer, "hasdispatchorderimport" boolean, "hasinvalidimport" boolean, "hasnodispatchorderimport" boolean, "hasvalidimport" boolean, "isspecifiedserialno" boolean, "stocklocation_dispatchpalletcount" integer, "stocklocation_stockcagecount" integer, "isavailabletoprocess" boolean, "isnotavailabletoprocess" boolean, "dispatchorderpriorityid" integer, "pickedpercent" numeric, "chargeablemovementtext" text, "hasmovement" boolean, "hasactivedispatchpallet" boolean, "availabletoprocesstext" text, "maxassetcount" integer, "dispatchorderfullname" text, "dispatchloadordercount" integer, "isrepatriation" boolean, "ownerclientid" integer, "ismixedrepatstockcage" boolean, "pickingcompletedate" date, "hasnoundodispatchapprovalimport" boolean, "hasundodispatchapprovalimport" boolean, "hasundodispatchapprovalimport_invalidimport" boolean, "hasundodispatchapprovalimport_validimport" boolean, "undodispatchapprovalimport_invalidcount" integer, "undodispatchapprovalimport_validcount" integer, "iscomplete" boolean, "isnotcomplete" boolean, "completedtext" text);
+CREATE FUNCTION dbo."usp_getdispatchorder"("dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorder_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientporef",
+           t."dispatchorderid",
+           t."dispatchtoclientid",
+           t."orderdatetime",
+           t."dispatchordertypeid",
+           t."notes",
+           t."consignmentclientid",
+           t."dispatchorderno",
+           t."dispatchorderstatusname",
+           t."trafficlightid",
+           t."iscancelled",
+           t."dispatchordernotext",
+           t."dispatchtoaddressid",
+           t."dispatchtofulladdress",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
+           (SELECT count(*)::int FROM dbo."dispatchorderfile" x WHERE x."dispatchorderid" = t."dispatchorderid"),
+           t."issingle",
+           t."subtitletext",
+           t."lastdispatcheddatetime",
+           t."totalassetcount",
+           t."dispatchapprovedassetcount",
+           t."dispatchedassetcount",
+           t."dispatchorderimport_invalidcount",
+           t."dispatchorderimport_validcount",
+           t."hasdispatchorderimport",
+           t."hasinvalidimport",
+           t."hasnodispatchorderimport",
+           t."hasvalidimport",
+           t."isspecifiedserialno",
+           t."stocklocation_dispatchpalletcount",
+           t."stocklocation_stockcagecount",
+           t."isavailabletoprocess",
+           t."isnotavailabletoprocess",
+           t."dispatchorderpriorityid",
+           t."pickedpercent",
+           t."chargeablemovementtext",
+           t."hasmovement",
+           t."hasactivedispatchpallet",
+           t."availabletoprocesstext",
+           t."maxassetcount",
+           t."dispatchorderfullname",
+           (SELECT count(*)::int FROM dbo."dispatchloadorder" x WHERE x."dispatchorderid" = t."dispatchorderid"),
+           t."isrepatriation",
+           t."ownerclientid",
+           t."ismixedrepatstockcage",
+           t."pickingcompletedate",
+           t."hasnoundodispatchapprovalimport",
+           t."hasundodispatchapprovalimport",
+           t."hasundodispatchapprovalimport_invalidimport",
+           t."hasundodispatchapprovalimport_validimport",
+           t."undodispatchapprovalimport_invalidcount",
+           t."undodispatchapprovalimport_validcount",
+           t."iscomplete",
+           t."isnotcomplete",
+           t."completedtext"
+    FROM dbo."dispatchorder" t
+    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
+    ORDER BY t."dispatchorderid"
+$$;
+
+-- Silos/DispatchOrder
+CREATE FUNCTION dbo."usp_savedispatchorder"("clientporef" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, INOUT "dispatchorderid" integer DEFAULT NULL, "dispatchordertypeid" integer DEFAULT NULL, "dispatchtoclientid" integer DEFAULT NULL, "notes" text DEFAULT NULL, "dispatchtoaddressid" integer DEFAULT NULL, "isspecifiedserialno" boolean DEFAULT NULL, "dispatchorderpriorityid" integer DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "ownerclientid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."dispatchorder" AS t ("clientporef", "consignmentclientid", "dispatchordertypeid", "dispatchtoclientid", "notes", "dispatchtoaddressid", "isspecifiedserialno", "dispatchorderpriorityid", "isrepatriation", "ownerclientid") VALUES ($1, $2, $4, $5, $6, $7, coalesce($8, false), $9, coalesce($10, false), $11) RETURNING t."dispatchorderid" INTO "usp_savedispatchorder"."dispatchorderid";
+    ELSE
+        UPDATE dbo."dispatchorder" AS t SET "clientporef" = $1, "consignmentclientid" = $2, "dispatchordertypeid" = $4, "dispatchtoclientid" = $5, "notes" = $6, "dispatchtoaddressid" = $7, "isspecifiedserialno" = coalesce($8, false), "dispatchorderpriorityid" = $9, "isrepatriation" = coalesce($10, false), "ownerclientid" = $11 WHERE t."dispatchorderid" = $3;
+    END IF;
+END $$;
+
+-- Silos/DispatchOrder_AvailableToProcess
+CREATE FUNCTION dbo."usp_processdispatchorder_availabletoprocess"("dispatchorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_AvailableToProcess', "usp_processdispatchorder_availabletoprocess"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/DispatchOrder_ByDispatchLoadID
+CREATE TYPE dbo."usp_getdispatchorder_bydispatchloadid_row" AS ("dispatchorderid" integer, "isallassetsdispatched" boolean, "issingle" boolean, "dispatchloadid" integer, "dispatchorderfullname" text);
+CREATE FUNCTION dbo."usp_getdispatchorder_bydispatchloadid"("dispatchloadid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorder_bydispatchloadid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchorderid",
+           t."isallassetsdispatched",
+           t."issingle",
+           t."dispatchloadid",
+           t."dispatchorderfullname"
+    FROM dbo."dispatchorder" t
+    ORDER BY t."dispatchorderid"
+$$;
+
+-- Silos/DispatchOrder_CalcTotals
+CREATE FUNCTION dbo."usp_processdispatchorder_calctotals"("dispatchorderid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_CalcTotals', "usp_processdispatchorder_calctotals"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/DispatchOrder_Cancel
+CREATE FUNCTION dbo."usp_processdispatchorder_cancel"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_Cancel', NULL, NULL);
+END $$;
+
+-- Silos/DispatchOrder_Complete
+CREATE FUNCTION dbo."usp_processdispatchorder_complete"("dispatchorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_Complete', "usp_processdispatchorder_complete"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/DispatchOrder_DispatchList, DispatchOrder_InvalidImport
+CREATE TYPE dbo."usp_getdispatchorder_dispatchlist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "dispatcheddate" date, "dispatchedfromstockcagestocklocationcount" integer, "dispatchorderid" integer, "dispatchordertypename" text, "salesorderlinecount" integer, "trafficlightid" integer, "dispatchtoclientname" text, "dispatchordernotext" text, "hasnonzerotransportcostdispatchloadorder" boolean, "assetserialno" text, "dispatchorderimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
+CREATE FUNCTION dbo."usp_getdispatchorder_dispatchlist"("dispatcheddatefrom" date DEFAULT NULL, "dispatcheddateto" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "hasnonzerotransportcostdispatchloadorder" boolean DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorder_dispatchlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."dispatcheddate",
+           t."dispatchedfromstockcagestocklocationcount",
+           t."dispatchorderid",
+           (SELECT x."dispatchordertypename" FROM dbo."dispatchordertype" x WHERE x."dispatchordertypeid" = t."dispatchordertypeid"),
+           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."dispatchorderid" = t."dispatchorderid"),
+           t."trafficlightid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
+           t."dispatchordernotext",
+           t."hasnonzerotransportcostdispatchloadorder",
+           t."assetserialno",
+           t."dispatchorderimportid",
+           t."errormessage",
+           t."rowno",
+           t."shorterrormessage"
+    FROM dbo."dispatchorder" t
+    WHERE ($3 IS NULL OR t."consignmentclientid" = $3)
+      AND ($5 IS NULL OR t."dispatchorderid" = $5)
+    ORDER BY t."dispatchorderid"
+$$;
+
+-- Silos/DispatchOrder_InvalidImport
+CREATE TYPE dbo."usp_getdispatchorder_invalidimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "dispatchorderimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
+CREATE FUNCTION dbo."usp_getdispatchorder_invalidimport"("dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorder_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."dispatchorderid",
+           t."dispatchorderimportid",
+           t."errormessage",
+           t."rowno",
+           t."shorterrormessage"
+    FROM dbo."dispatchorder" t
+    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
+    ORDER BY t."dispatchorderid"
+$$;
+
+-- Silos/DispatchOrder_IsUpdated
+CREATE FUNCTION dbo."usp_processdispatchorder_isupdated"("dispatchorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_IsUpdated', "usp_processdispatchorder_isupdated"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DispatchOrder_List
+CREATE TYPE dbo."usp_getdispatchorder_list_row" AS ("clientporef" text, "consignmentclientname" text, "dispatchorderid" integer, "dispatchorderno" integer, "dispatchordertypename" text, "dispatchtoclientid" integer, "dispatchtoclientname" text, "orderdatetime" timestamp, "trafficlightid" integer, "dispatchorderstatusname" text, "dispatchordertypeid" integer, "consignmentclientid" integer, "maxassetcount" integer, "filterdispatchorderstatusid" integer, "dispatchordernotext" text, "dispatchtofulladdress" text, "lastdispatcheddatetime" timestamp, "dispatchedassetcount" integer, "totalassetcount" integer, "isspecifiedserialno" boolean, "stocklocation_dispatchpalletcount" integer, "isnotspecifiedserialno" boolean, "dispatchorderpriorityid" integer, "priorityname" text, "availabletoprocessdatetime" timestamp, "isrepatriation" boolean, "ownerclientid" integer, "ownerclientname" text, "pickingcompletedate" date, "hasnonzerotransportcostdispatchloadorder" boolean);
+CREATE FUNCTION dbo."usp_getdispatchorder_list"("clientporef" text DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "dispatchtoclientid" integer DEFAULT NULL, "dispatchordertypeid" integer DEFAULT NULL, "orderdatefrom" date DEFAULT NULL, "orderdateto" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "filterdispatchorderstatusid" integer DEFAULT NULL, "isspecifiedserialno" boolean DEFAULT NULL, "isnotspecifiedserialno" boolean DEFAULT NULL, "dispatchorderpriorityid" integer DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "hasnonzerotransportcostdispatchloadorder" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorder_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientporef",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."dispatchorderid",
+           t."dispatchorderno",
+           (SELECT x."dispatchordertypename" FROM dbo."dispatchordertype" x WHERE x."dispatchordertypeid" = t."dispatchordertypeid"),
+           t."dispatchtoclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
+           t."orderdatetime",
+           t."trafficlightid",
+           t."dispatchorderstatusname",
+           t."dispatchordertypeid",
+           t."consignmentclientid",
+           t."maxassetcount",
+           t."filterdispatchorderstatusid",
+           t."dispatchordernotext",
+           t."dispatchtofulladdress",
+           t."lastdispatcheddatetime",
+           t."dispatchedassetcount",
+           t."totalassetcount",
+           t."isspecifiedserialno",
+           t."stocklocation_dispatchpalletcount",
+           t."isnotspecifiedserialno",
+           t."dispatchorderpriorityid",
+           t."priorityname",
+           t."availabletoprocessdatetime",
+           t."isrepatriation",
+           t."ownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."pickingcompletedate",
+           t."hasnonzerotransportcostdispatchloadorder"
+    FROM dbo."dispatchorder" t
+    WHERE ($1 IS NULL OR upper(t."clientporef") = upper($1))
+      AND ($3 IS NULL OR t."dispatchtoclientid" = $3)
+      AND ($4 IS NULL OR t."dispatchordertypeid" = $4)
+      AND ($7 IS NULL OR t."consignmentclientid" = $7)
+      AND (NOT coalesce($9, false) OR t."isspecifiedserialno")
+      AND ($11 IS NULL OR t."dispatchorderpriorityid" = $11)
+      AND (NOT coalesce($12, false) OR t."isrepatriation")
+      AND ($13 IS NULL OR t."ownerclientid" = $13)
+    ORDER BY t."dispatchorderid"
+$$;
+
+-- Silos/DispatchOrder_SimpleList
+CREATE TYPE dbo."usp_getdispatchorder_simplelist_row" AS ("dispatchorderid" integer, "consignmentclientid" integer, "dispatchorderfullname" text, "isallopen" boolean, "dispatchloadid" integer);
+CREATE FUNCTION dbo."usp_getdispatchorder_simplelist"("consignmentclientid" integer DEFAULT NULL, "isallopen" boolean DEFAULT NULL, "dispatchloadid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorder_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchorderid",
+           t."consignmentclientid",
+           t."dispatchorderfullname",
+           t."isallopen",
+           t."dispatchloadid"
+    FROM dbo."dispatchorder" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+    ORDER BY t."dispatchorderid"
+$$;
+
+-- Silos/DispatchOrder_StockCageValidate
+CREATE TYPE dbo."usp_getdispatchorder_stockcagevalidate_row" AS ("isactive" boolean, "iswholestockcage" boolean, "dispatchorderid" integer, "hasdispatchorderstocklocation" boolean, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "locationid" integer, "locationname" text, "pickedmovementcount" integer, "totalassetcount" integer, "isempty" boolean);
+CREATE FUNCTION dbo."usp_getdispatchorder_stockcagevalidate"("dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorder_stockcagevalidate_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isactive",
+           t."iswholestockcage",
+           t."dispatchorderid",
+           t."hasdispatchorderstocklocation",
+           t."stockcagestocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."pickedmovementcount",
+           t."totalassetcount",
+           t."isempty"
+    FROM dbo."dispatchorder" t
+    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
+    ORDER BY t."dispatchorderid"
+$$;
+
+-- Silos/DispatchOrder_ValidImport
+CREATE TYPE dbo."usp_getdispatchorder_validimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "dispatchorderimportid" integer, "rowno" integer);
+CREATE FUNCTION dbo."usp_getdispatchorder_validimport"("dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorder_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."dispatchorderid",
+           t."dispatchorderimportid",
+           t."rowno"
+    FROM dbo."dispatchorder" t
+    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
+    ORDER BY t."dispatchorderid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchOrderAssetType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchOrderAssetType
+CREATE TYPE dbo."usp_getdispatchorderassettype_row" AS ("assettypeid" integer, "dispatchorderassettypeid" integer, "dispatchorderid" integer, "maxassetcount" integer, "assetmodelid" integer, "iscomplete" boolean);
+CREATE FUNCTION dbo."usp_getdispatchorderassettype"("dispatchorderassettypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorderassettype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           t."dispatchorderassettypeid",
+           t."dispatchorderid",
+           t."maxassetcount",
+           t."assetmodelid",
+           t."iscomplete"
+    FROM dbo."dispatchorderassettype" t
+    WHERE ($1 IS NULL OR t."dispatchorderassettypeid" = $1)
+    ORDER BY t."dispatchorderassettypeid"
+$$;
+
+-- Silos/DispatchOrderAssetType
+CREATE FUNCTION dbo."usp_savedispatchorderassettype"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, INOUT "dispatchorderassettypeid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "maxassetcount" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."dispatchorderassettype" AS t ("assetmodelid", "assettypeid", "dispatchorderid", "maxassetcount") VALUES ($1, $2, $4, $5) RETURNING t."dispatchorderassettypeid" INTO "usp_savedispatchorderassettype"."dispatchorderassettypeid";
+    ELSE
+        UPDATE dbo."dispatchorderassettype" AS t SET "assetmodelid" = $1, "assettypeid" = $2, "dispatchorderid" = $4, "maxassetcount" = $5 WHERE t."dispatchorderassettypeid" = $3;
+    END IF;
+END $$;
+
+-- Silos/DispatchOrderAssetType
+CREATE FUNCTION dbo."usp_deletedispatchorderassettype"("dispatchorderassettypeid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."dispatchorderassettype" t WHERE t."dispatchorderassettypeid" = $1;
+END $$;
+
+-- Silos/DispatchOrderAssetType_List
+CREATE TYPE dbo."usp_getdispatchorderassettype_list_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "dispatchapprovedassetcount" integer, "dispatchedassetcount" integer, "dispatchorderassettypeid" integer, "dispatchorderid" integer, "hassalesorderline" boolean, "lastupdatedtext" text, "maxassetcount" integer, "remainingassetcount" integer, "totalassetcount" integer, "trafficlightid" integer, "onloadassetcount" integer, "onpalletassetcount" integer, "hasremainingasset" boolean);
+CREATE FUNCTION dbo."usp_getdispatchorderassettype_list"("dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorderassettype_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."dispatchapprovedassetcount",
+           t."dispatchedassetcount",
+           t."dispatchorderassettypeid",
+           t."dispatchorderid",
+           t."hassalesorderline",
+           t."lastupdatedtext",
+           t."maxassetcount",
+           t."remainingassetcount",
+           t."totalassetcount",
+           t."trafficlightid",
+           t."onloadassetcount",
+           t."onpalletassetcount",
+           t."hasremainingasset"
+    FROM dbo."dispatchorderassettype" t
+    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
+    ORDER BY t."dispatchorderassettypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchOrderFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchOrderFile
+CREATE TYPE dbo."usp_getdispatchorderfile_row" AS ("dispatchorderfileid" integer, "dispatchorderid" integer, "filerefid" integer, "lastupdatedtext" text, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getdispatchorderfile"("dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorderfile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchorderfileid",
+           t."dispatchorderid",
+           t."filerefid",
+           t."lastupdatedtext",
+           t."filereffullname"
+    FROM dbo."dispatchorderfile" t
+    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
+    ORDER BY t."dispatchorderfileid"
+$$;
+
+-- Silos/DispatchOrderFile
+CREATE FUNCTION dbo."usp_savedispatchorderfile"(INOUT "dispatchorderfileid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."dispatchorderfile" AS t ("dispatchorderid", "filerefid") VALUES ($2, $3) RETURNING t."dispatchorderfileid" INTO "usp_savedispatchorderfile"."dispatchorderfileid";
+    ELSE
+        UPDATE dbo."dispatchorderfile" AS t SET "dispatchorderid" = $2, "filerefid" = $3 WHERE t."dispatchorderfileid" = $1;
+    END IF;
+END $$;
+
+-- Silos/DispatchOrderFile
+CREATE FUNCTION dbo."usp_deletedispatchorderfile"("dispatchorderfileid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."dispatchorderfile" t WHERE t."dispatchorderfileid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchOrderImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchOrderImport_Commit
+CREATE FUNCTION dbo."usp_processdispatchorderimport_commit"("dispatchorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_Commit', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DispatchOrderImport_Delete
+CREATE FUNCTION dbo."usp_processdispatchorderimport_delete"("dispatchorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."dispatchorderimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."dispatchorderid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_Delete', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DispatchOrderImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processdispatchorderimport_deleteinvalid"("dispatchorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."dispatchorderimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."dispatchorderid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_DeleteInvalid', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/DispatchOrderImport_Validate
+CREATE FUNCTION dbo."usp_processdispatchorderimport_validate"("dispatchorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_Validate', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchOrderPriority
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchOrderPriority
+CREATE TYPE dbo."usp_getdispatchorderpriority_row" AS ("dispatchorderpriorityid" integer, "priorityname" text);
+CREATE FUNCTION dbo."usp_getdispatchorderpriority"()
+RETURNS SETOF dbo."usp_getdispatchorderpriority_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchorderpriorityid",
+           t."priorityname"
+    FROM dbo."dispatchorderpriority" t
+    ORDER BY t."dispatchorderpriorityid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchOrderStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchOrderStatus
+CREATE TYPE dbo."usp_getdispatchorderstatus_row" AS ("dispatchorderstatusid" integer, "dispatchorderstatusname" text);
+CREATE FUNCTION dbo."usp_getdispatchorderstatus"()
+RETURNS SETOF dbo."usp_getdispatchorderstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchorderstatusid",
+           t."dispatchorderstatusname"
+    FROM dbo."dispatchorderstatus" t
+    ORDER BY t."dispatchorderstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchOrderStockLocation
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchOrderStockLocation_LayerList
+CREATE FUNCTION dbo."usp_getdispatchorderstocklocation_layerlist"("dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."dispatchorderstocklocation" LANGUAGE sql STABLE AS $$
+    SELECT t.* FROM dbo."dispatchorderstocklocation" t
+    ORDER BY t."dispatchorderstocklocationid"
+$$;
+
+-- Silos/DispatchOrderStockLocation_List
+CREATE TYPE dbo."usp_getdispatchorderstocklocation_list_row" AS ("availabletoprocessdate" date, "consignmentclientname" text, "dispatchorderassetcount" integer, "dispatchorderid" integer, "dispatchordernotext" text, "dispatchorderpriorityid" integer, "handlingunitstocklocationname" text, "locationid" integer, "priorityname" text, "stockcagestocklocationname" text, "stocklocationid" integer, "stocklocationstocklocationid" integer, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getdispatchorderstocklocation_list"("dispatchorderpriorityid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorderstocklocation_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."availabletoprocessdate",
+           t."consignmentclientname",
+           t."dispatchorderassetcount",
+           t."dispatchorderid",
+           t."dispatchordernotext",
+           t."dispatchorderpriorityid",
+           t."handlingunitstocklocationname",
+           t."locationid",
+           t."priorityname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
+           t."stocklocationid",
+           t."stocklocationstocklocationid",
+           t."trafficlightid"
+    FROM dbo."dispatchorderstocklocation" t
+    ORDER BY t."dispatchorderstocklocationid"
+$$;
+
+-- Silos/DispatchOrderStockLocation_StockCageFullList
+CREATE TYPE dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" AS ("availabletoprocessdate" date, "handlingunitstocklocationname" text, "locationid" integer, "locationname" text, "priorityname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocklocationstocklocationname" text, "totalassetcount" integer, "dispatchorderpriorityid" integer, "dispatchordercount" integer, "trafficlightid" integer, "alldispatchorderassetcount" integer, "stocklocationstocklocationid" integer);
+CREATE FUNCTION dbo."usp_getdispatchorderstocklocation_stockcagefulllist"("handlingunitstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "dispatchorderpriorityid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."availabletoprocessdate",
+           t."handlingunitstocklocationname",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."priorityname",
+           t."stockcagestocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."totalassetcount",
+           t."dispatchorderpriorityid",
+           t."dispatchordercount",
+           t."trafficlightid",
+           t."alldispatchorderassetcount",
+           t."stocklocationstocklocationid"
+    FROM dbo."dispatchorderstocklocation" t
+    ORDER BY t."dispatchorderstocklocationid"
+$$;
+
+-- Silos/DispatchOrderStockLocation_StockCageList
+CREATE TYPE dbo."usp_getdispatchorderstocklocation_stockcagelist_row" AS ("anotherdispatchorderassetcount" integer, "currentdispatchorderassetcount" integer, "dispatchorderid" integer, "handlingunitstocklocationname" text, "hascurrentdispatchorderasset" boolean, "isavailabletoprocess" boolean, "iswholestockcage" boolean, "locationid" integer, "locationname" text, "nodispatchorderassetcount" integer, "pickedmovementcount" integer, "stockcagelayercount" integer, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocklocationstocklocationname" text, "totalassetcount" integer, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getdispatchorderstocklocation_stockcagelist"("dispatchorderid" integer DEFAULT NULL, "hascurrentdispatchorderasset" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."anotherdispatchorderassetcount",
+           t."currentdispatchorderassetcount",
+           t."dispatchorderid",
+           t."handlingunitstocklocationname",
+           t."hascurrentdispatchorderasset",
+           t."isavailabletoprocess",
+           t."iswholestockcage",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."nodispatchorderassetcount",
+           t."pickedmovementcount",
+           t."stockcagelayercount",
+           t."stockcagestocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."totalassetcount",
+           t."trafficlightid"
+    FROM dbo."dispatchorderstocklocation" t
+    ORDER BY t."dispatchorderstocklocationid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DispatchOrderType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DispatchOrderType
+CREATE TYPE dbo."usp_getdispatchordertype_row" AS ("dispatchordertypeid" integer, "dispatchordertypename" text);
+CREATE FUNCTION dbo."usp_getdispatchordertype"()
+RETURNS SETOF dbo."usp_getdispatchordertype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchordertypeid",
+           t."dispatchordertypename"
+    FROM dbo."dispatchordertype" t
+    ORDER BY t."dispatchordertypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- DropAllFunctions
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/DropAllFunctions
+CREATE FUNCTION dbo."usp_admin_processdropallfunctions"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_Admin_ProcessDropAllFunctions', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ErrorLog
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ErrorLog_Overnight
+CREATE FUNCTION dbo."usp_system_processerrorlog_overnight"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessErrorLog_Overnight', NULL, NULL);
+END $$;
+
+-- Silos/ErrorLog_Retry
+CREATE FUNCTION dbo."usp_system_processerrorlog_retry"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessErrorLog_Retry', NULL, NULL);
+END $$;
+
+-- Silos/ErrorLog_SQLTimeoutAlertText
+CREATE TYPE dbo."usp_system_geterrorlog_sqltimeoutalerttext_row" AS ("alertemailaddress" text, "fromdatetime" timestamp, "isalert" boolean, "timeoutalerttext" text, "todatetime" timestamp, "iselevate" boolean);
+CREATE FUNCTION dbo."usp_system_geterrorlog_sqltimeoutalerttext"()
+RETURNS SETOF dbo."usp_system_geterrorlog_sqltimeoutalerttext_row" LANGUAGE sql STABLE AS $$
+    SELECT t."alertemailaddress",
+           t."fromdatetime",
+           t."isalert",
+           t."timeoutalerttext",
+           t."todatetime",
+           t."iselevate"
+    FROM dbo."errorlog" t
+    ORDER BY t."errorlogid"
+$$;
+
+-- Silos/ErrorLog_SQLTimeoutList
+CREATE TYPE dbo."usp_system_geterrorlog_sqltimeoutlist_row" AS ("eventname" text, "fromdatetime" timestamp, "querytimeout" integer, "timeoutcount" integer, "todatetime" timestamp);
+CREATE FUNCTION dbo."usp_system_geterrorlog_sqltimeoutlist"()
+RETURNS SETOF dbo."usp_system_geterrorlog_sqltimeoutlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."eventname",
+           t."fromdatetime",
+           t."querytimeout",
+           t."timeoutcount",
+           t."todatetime"
+    FROM dbo."errorlog" t
+    ORDER BY t."errorlogid"
+$$;
+
+-- Silos/ErrorLog_Summary
+CREATE TYPE dbo."usp_system_geterrorlog_summary_row" AS ("errorcount" integer, "errordate" date, "errortypeid" integer, "errortypename" text, "iserror" boolean);
+CREATE FUNCTION dbo."usp_system_geterrorlog_summary"()
+RETURNS SETOF dbo."usp_system_geterrorlog_summary_row" LANGUAGE sql STABLE AS $$
+    SELECT t."errorcount",
+           t."errordate",
+           t."errortypeid",
+           t."errortypename",
+           t."iserror"
+    FROM dbo."errorlog" t
+    ORDER BY t."errorlogid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- EventLog
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/EventLog_AutoComplete
+CREATE FUNCTION dbo."usp_system_processeventlog_autocomplete"("schedulerid" integer DEFAULT NULL, "eventlogid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."eventlog" AS t SET "schedulerid" = coalesce($1, t."schedulerid") WHERE t."eventlogid" = $2;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessEventLog_AutoComplete', "usp_system_processeventlog_autocomplete"."eventlogid", '@SchedulerID=' || coalesce($1::text, 'NULL') || ', ' || '@EventLogID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/EventLog_DeploymentList
+CREATE TYPE dbo."usp_system_geteventlog_deploymentlist_row" AS ("schedulerid" integer);
+CREATE FUNCTION dbo."usp_system_geteventlog_deploymentlist"("schedulerid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_system_geteventlog_deploymentlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."schedulerid"
+    FROM dbo."eventlog" t
+    WHERE ($1 IS NULL OR t."schedulerid" = $1)
+    ORDER BY t."eventlogid"
+$$;
+
+-- Silos/EventLog_InProgressList
+CREATE TYPE dbo."usp_system_geteventlog_inprogresslist_row" AS ("jobdisplayname" text, "startlocaldatetime" timestamp, "schedulerid" integer);
+CREATE FUNCTION dbo."usp_system_geteventlog_inprogresslist"("schedulerid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_system_geteventlog_inprogresslist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."jobdisplayname",
+           t."startlocaldatetime",
+           t."schedulerid"
+    FROM dbo."eventlog" t
+    WHERE ($1 IS NULL OR t."schedulerid" = $1)
+    ORDER BY t."eventlogid"
+$$;
+
+-- Silos/EventLog_List
+CREATE FUNCTION dbo."usp_system_geteventlog_list"()
+RETURNS SETOF dbo."eventlog" LANGUAGE sql STABLE AS $$
+    SELECT t.* FROM dbo."eventlog" t
+    ORDER BY t."eventlogid"
+$$;
+
+-- Silos/EventLog_Notes
+CREATE FUNCTION dbo."usp_system_saveeventlog_notes"("eventlogid" integer DEFAULT NULL, "notes" text DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."eventlog" AS t SET "notes" = $2 WHERE t."eventlogid" = $1;
+END $$;
+
+-- Silos/EventLog_Overnight
+CREATE FUNCTION dbo."usp_system_processeventlog_overnight"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessEventLog_Overnight', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- FailureCategory
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/FailureCategory
+CREATE TYPE dbo."usp_getfailurecategory_row" AS ("failurecategorydesc" text, "failurecategoryid" integer, "failurecategoryname" text, "failurecode" text, "isactive" boolean, "serviceitemtypeid" integer, "iscleaningcheck" boolean, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean);
+CREATE FUNCTION dbo."usp_getfailurecategory"()
+RETURNS SETOF dbo."usp_getfailurecategory_row" LANGUAGE sql STABLE AS $$
+    SELECT t."failurecategorydesc",
+           t."failurecategoryid",
+           t."failurecategoryname",
+           t."failurecode",
+           t."isactive",
+           t."serviceitemtypeid",
+           t."iscleaningcheck",
+           t."isinvoiceasmajorrepair",
+           t."isinvoiceaspaintrepairboss",
+           t."isinvoiceaspaintrepaircannister"
+    FROM dbo."failurecategory" t
+    ORDER BY t."failurecategoryid"
+$$;
+
+-- Silos/FailureCategory
+CREATE FUNCTION dbo."usp_savefailurecategory"("failurecategorydesc" text DEFAULT NULL, INOUT "failurecategoryid" integer DEFAULT NULL, "failurecategoryname" text DEFAULT NULL, "failurecode" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "serviceitemtypeid" integer DEFAULT NULL, "isinvoiceasmajorrepair" boolean DEFAULT NULL, "isinvoiceaspaintrepairboss" boolean DEFAULT NULL, "isinvoiceaspaintrepaircannister" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."failurecategory" AS t ("failurecategorydesc", "failurecategoryname", "failurecode", "isactive", "serviceitemtypeid", "isinvoiceasmajorrepair", "isinvoiceaspaintrepairboss", "isinvoiceaspaintrepaircannister") VALUES ($1, $3, $4, coalesce($5, false), $6, coalesce($7, false), coalesce($8, false), coalesce($9, false)) RETURNING t."failurecategoryid" INTO "usp_savefailurecategory"."failurecategoryid";
+    ELSE
+        UPDATE dbo."failurecategory" AS t SET "failurecategorydesc" = $1, "failurecategoryname" = $3, "failurecode" = $4, "isactive" = coalesce($5, false), "serviceitemtypeid" = $6, "isinvoiceasmajorrepair" = coalesce($7, false), "isinvoiceaspaintrepairboss" = coalesce($8, false), "isinvoiceaspaintrepaircannister" = coalesce($9, false) WHERE t."failurecategoryid" = $2;
+    END IF;
+END $$;
+
+-- Silos/FailureCategory
+CREATE FUNCTION dbo."usp_deletefailurecategory"("failurecategoryid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."failurecategory" t WHERE t."failurecategoryid" = $1;
+END $$;
+
+-- Silos/FailureCategory_ByServiceItem
+CREATE TYPE dbo."usp_getfailurecategory_byserviceitem_row" AS ("compositefailurecode" text, "serviceitemid" integer, "salesorderlineid" integer, "iscritical" boolean, "ispass" boolean);
+CREATE FUNCTION dbo."usp_getfailurecategory_byserviceitem"()
+RETURNS SETOF dbo."usp_getfailurecategory_byserviceitem_row" LANGUAGE sql STABLE AS $$
+    SELECT t."compositefailurecode",
+           t."serviceitemid",
+           t."salesorderlineid",
+           t."iscritical",
+           t."ispass"
+    FROM dbo."failurecategory" t
+    ORDER BY t."failurecategoryid"
+$$;
+
+-- Silos/FailureCategory_List
+CREATE TYPE dbo."usp_getfailurecategory_list_row" AS ("failurecategoryid" integer, "failurecategoryname" text, "failurecategoryshortdesc" text, "failurecode" text, "isactive" boolean, "serviceitemtypeid" integer, "failurecategorydesc" text, "serviceitemtypename" text, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean);
+CREATE FUNCTION dbo."usp_getfailurecategory_list"()
+RETURNS SETOF dbo."usp_getfailurecategory_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."failurecategoryid",
+           t."failurecategoryname",
+           t."failurecategoryshortdesc",
+           t."failurecode",
+           t."isactive",
+           t."serviceitemtypeid",
+           t."failurecategorydesc",
+           (SELECT x."serviceitemtypename" FROM dbo."serviceitemtype" x WHERE x."serviceitemtypeid" = t."serviceitemtypeid"),
+           t."isinvoiceasmajorrepair",
+           t."isinvoiceaspaintrepairboss",
+           t."isinvoiceaspaintrepaircannister"
+    FROM dbo."failurecategory" t
+    ORDER BY t."failurecategoryid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- FailureType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/FailureType
+CREATE TYPE dbo."usp_getfailuretype_row" AS ("failuretypeid" integer, "failuretypename" text, "iscritical" boolean);
+CREATE FUNCTION dbo."usp_getfailuretype"("failuretypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getfailuretype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."failuretypeid",
+           t."failuretypename",
+           t."iscritical"
+    FROM dbo."failuretype" t
+    WHERE ($1 IS NULL OR t."failuretypeid" = $1)
+    ORDER BY t."failuretypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- FileRef
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/FileRef
+CREATE TYPE dbo."usp_getfileref_row" AS ("filechecksum" text, "fileextension" text, "filename" text, "filerefid" integer, "filesizetext" text, "filesubtypeadminname" text, "filesubtypeid" integer, "contenttype" text, "filesizemb" numeric, "clientid" integer, "iswebaccessible" boolean, "iswebserviceaccessible" boolean, "filestoragename" text);
+CREATE FUNCTION dbo."usp_getfileref"("filerefid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getfileref_row" LANGUAGE sql STABLE AS $$
+    SELECT t."filechecksum",
+           t."fileextension",
+           t."filename",
+           t."filerefid",
+           t."filesizetext",
+           t."filesubtypeadminname",
+           t."filesubtypeid",
+           t."contenttype",
+           t."filesizemb",
+           t."clientid",
+           t."iswebaccessible",
+           t."iswebserviceaccessible",
+           t."filestoragename"
+    FROM dbo."fileref" t
+    WHERE ($1 IS NULL OR t."filerefid" = $1)
+    ORDER BY t."filerefid"
+$$;
+
+-- Silos/FileRef
+CREATE FUNCTION dbo."usp_savefileref"("filechecksum" text DEFAULT NULL, "fileextension" text DEFAULT NULL, "filename" text DEFAULT NULL, INOUT "filerefid" integer DEFAULT NULL, "filesubtypeid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL, "filesizemb" numeric DEFAULT NULL, "clientid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $4 IS NULL OR $4 = 0 THEN
+        INSERT INTO dbo."fileref" AS t ("filechecksum", "fileextension", "filename", "filesubtypeid", "webuid", "filesizemb", "clientid") VALUES ($1, $2, $3, $5, $6, $7, $8) RETURNING t."filerefid" INTO "usp_savefileref"."filerefid";
+    ELSE
+        UPDATE dbo."fileref" AS t SET "filechecksum" = $1, "fileextension" = $2, "filename" = $3, "filesubtypeid" = $5, "webuid" = $6, "filesizemb" = $7, "clientid" = $8 WHERE t."filerefid" = $4;
+    END IF;
+END $$;
+
+-- Silos/FileRef
+CREATE FUNCTION dbo."usp_deletefileref"("filerefid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."fileref" t WHERE t."filerefid" = $1;
+END $$;
+
+-- Silos/FileRef_BlobList
+CREATE TYPE dbo."usp_getfileref_bloblist_row" AS ("blobname" text, "filerefid" integer);
+CREATE FUNCTION dbo."usp_getfileref_bloblist"()
+RETURNS SETOF dbo."usp_getfileref_bloblist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."blobname",
+           t."filerefid"
+    FROM dbo."fileref" t
+    ORDER BY t."filerefid"
+$$;
+
+-- Silos/FileRef_FileStorageList
+CREATE TYPE dbo."usp_getfileref_filestoragelist_row" AS ("filerefid" integer, "filestoragename" text);
+CREATE FUNCTION dbo."usp_getfileref_filestoragelist"()
+RETURNS SETOF dbo."usp_getfileref_filestoragelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."filerefid",
+           t."filestoragename"
+    FROM dbo."fileref" t
+    ORDER BY t."filerefid"
+$$;
+
+-- Silos/FileRef_OrphanList
+CREATE TYPE dbo."usp_getfileref_orphanlist_row" AS ("filerefid" integer, "filesubtypeadminname" text, "fileextension" text, "filename" text);
+CREATE FUNCTION dbo."usp_getfileref_orphanlist"()
+RETURNS SETOF dbo."usp_getfileref_orphanlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."filerefid",
+           t."filesubtypeadminname",
+           t."fileextension",
+           t."filename"
+    FROM dbo."fileref" t
+    ORDER BY t."filerefid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- FileSubType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/FileSubType
+CREATE TYPE dbo."usp_getfilesubtype_row" AS ("filesubtypeid" integer, "hasfilename" boolean);
+CREATE FUNCTION dbo."usp_getfilesubtype"("filesubtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getfilesubtype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."filesubtypeid",
+           t."hasfilename"
+    FROM dbo."filesubtype" t
+    WHERE ($1 IS NULL OR t."filesubtypeid" = $1)
+    ORDER BY t."filesubtypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ForeignAssetActionImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ForeignAssetActionImport_Delete
+CREATE FUNCTION dbo."usp_processforeignassetactionimport_delete"("consignmentclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."foreignassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."consignmentclientid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessForeignAssetActionImport_Delete', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ForeignAssetActionImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processforeignassetactionimport_deleteinvalid"("consignmentclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."foreignassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."consignmentclientid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessForeignAssetActionImport_DeleteInvalid', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ForeignAssetActionImport_Validate
+CREATE FUNCTION dbo."usp_processforeignassetactionimport_validate"("consignmentclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessForeignAssetActionImport_Validate', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ForeignAssetAction
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ForeignAssetAction_Commit
+CREATE FUNCTION dbo."usp_processforeignassetaction_commit"("consignmentclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessForeignAssetAction_Commit', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ForeignAssetAction_InvalidImport
+CREATE TYPE dbo."usp_getforeignassetaction_invalidimport_row" AS ("actiontext" text, "assetserialno" text, "rowno" integer, "consignmentclientid" integer, "importforeignassetactionid" integer, "errormessage" text, "shorterrormessage" text);
+CREATE FUNCTION dbo."usp_getforeignassetaction_invalidimport"("consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getforeignassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."actiontext",
+           t."assetserialno",
+           t."rowno",
+           t."consignmentclientid",
+           t."importforeignassetactionid",
+           t."errormessage",
+           t."shorterrormessage"
+    FROM dbo."foreignassetaction" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+    ORDER BY t."foreignassetactionid"
+$$;
+
+-- Silos/ForeignAssetAction_ValidImport
+CREATE TYPE dbo."usp_getforeignassetaction_validimport_row" AS ("actiontext" text, "assetserialno" text, "rowno" integer, "consignmentclientid" integer, "importforeignassetactionid" integer);
+CREATE FUNCTION dbo."usp_getforeignassetaction_validimport"("consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getforeignassetaction_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."actiontext",
+           t."assetserialno",
+           t."rowno",
+           t."consignmentclientid",
+           t."importforeignassetactionid"
+    FROM dbo."foreignassetaction" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+    ORDER BY t."foreignassetactionid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ForeignAssetDecision
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ForeignAssetDecision
+CREATE TYPE dbo."usp_getforeignassetdecision_row" AS ("foreignassetdecisionid" integer, "foreignassetdecisionname" text, "isownedbyconsignmentclient" boolean, "isrepatriation" boolean);
+CREATE FUNCTION dbo."usp_getforeignassetdecision"()
+RETURNS SETOF dbo."usp_getforeignassetdecision_row" LANGUAGE sql STABLE AS $$
+    SELECT t."foreignassetdecisionid",
+           t."foreignassetdecisionname",
+           t."isownedbyconsignmentclient",
+           t."isrepatriation"
+    FROM dbo."foreignassetdecision" t
+    ORDER BY t."foreignassetdecisionid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ForeignAssetStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ForeignAssetStatus
+CREATE TYPE dbo."usp_getforeignassetstatus_row" AS ("foreignassetstatusid" integer, "foreignassetstatusname" text, "isallconsignment" boolean, "isalloriginator" boolean);
+CREATE FUNCTION dbo."usp_getforeignassetstatus"("isallconsignment" boolean DEFAULT NULL, "isalloriginator" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getforeignassetstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."foreignassetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
+           t."isallconsignment",
+           t."isalloriginator"
+    FROM dbo."foreignassetstatus" t
+    ORDER BY t."foreignassetstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ForeignAsset
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ForeignAsset_ConsignmentRecipientList
+CREATE TYPE dbo."usp_getforeignasset_consignmentrecipientlist_row" AS ("consignmentclientid" integer, "displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "isexternal" boolean);
+CREATE FUNCTION dbo."usp_getforeignasset_consignmentrecipientlist"("consignmentclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getforeignasset_consignmentrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           t."displayname",
+           t."emailaddress",
+           t."isbcc",
+           t."iscc",
+           t."isexternal"
+    FROM dbo."foreignasset" t
+    ORDER BY t."foreignassetid"
+$$;
+
+-- Silos/ForeignAsset_OriginatorRecipientList
+CREATE TYPE dbo."usp_getforeignasset_originatorrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "originatorclientid" integer, "isexternal" boolean);
+CREATE FUNCTION dbo."usp_getforeignasset_originatorrecipientlist"("originatorclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getforeignasset_originatorrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."displayname",
+           t."emailaddress",
+           t."isbcc",
+           t."iscc",
+           t."originatorclientid",
+           t."isexternal"
+    FROM dbo."foreignasset" t
+    ORDER BY t."foreignassetid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Haulier
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Haulier
+CREATE TYPE dbo."usp_gethaulier_row" AS ("haulierid" integer, "hauliername" text, "hauliertypeid" integer, "isactive" boolean, "lastupdatedtext" text);
+CREATE FUNCTION dbo."usp_gethaulier"("hauliertypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_gethaulier_row" LANGUAGE sql STABLE AS $$
+    SELECT t."haulierid",
+           t."hauliername",
+           t."hauliertypeid",
+           t."isactive",
+           t."lastupdatedtext"
+    FROM dbo."haulier" t
+    WHERE ($1 IS NULL OR t."hauliertypeid" = $1)
+      AND (NOT coalesce($2, false) OR t."isactive")
+    ORDER BY t."haulierid"
+$$;
+
+-- Silos/Haulier
+CREATE FUNCTION dbo."usp_savehaulier"(INOUT "haulierid" integer DEFAULT NULL, "hauliername" text DEFAULT NULL, "hauliertypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."haulier" AS t ("hauliername", "hauliertypeid", "isactive") VALUES ($2, $3, coalesce($4, false)) RETURNING t."haulierid" INTO "usp_savehaulier"."haulierid";
+    ELSE
+        UPDATE dbo."haulier" AS t SET "hauliername" = $2, "hauliertypeid" = $3, "isactive" = coalesce($4, false) WHERE t."haulierid" = $1;
+    END IF;
+END $$;
+
+-- Silos/Haulier
+CREATE FUNCTION dbo."usp_deletehaulier"("haulierid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."haulier" t WHERE t."haulierid" = $1;
+END $$;
+
+-- Silos/Haulier_ByDispatchLoadTypeID
+CREATE TYPE dbo."usp_gethaulier_bydispatchloadtypeid_row" AS ("haulierid" integer, "hauliername" text, "isactive" boolean, "loadtypeid" integer);
+CREATE FUNCTION dbo."usp_gethaulier_bydispatchloadtypeid"("isactive" boolean DEFAULT NULL, "loadtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_gethaulier_bydispatchloadtypeid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."haulierid",
+           t."hauliername",
+           t."isactive",
+           t."loadtypeid"
+    FROM dbo."haulier" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+    ORDER BY t."haulierid"
+$$;
+
+-- Silos/Haulier_BySalesOrderLoadTypeID
+CREATE TYPE dbo."usp_gethaulier_bysalesorderloadtypeid_row" AS ("haulierid" integer, "hauliername" text, "isactive" boolean, "loadtypeid" integer);
+CREATE FUNCTION dbo."usp_gethaulier_bysalesorderloadtypeid"("isactive" boolean DEFAULT NULL, "loadtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_gethaulier_bysalesorderloadtypeid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."haulierid",
+           t."hauliername",
+           t."isactive",
+           t."loadtypeid"
+    FROM dbo."haulier" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+    ORDER BY t."haulierid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- HaulierType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/HaulierType
+CREATE TYPE dbo."usp_gethauliertype_row" AS ("hauliertypeid" integer, "hauliertypename" text);
+CREATE FUNCTION dbo."usp_gethauliertype"()
+RETURNS SETOF dbo."usp_gethauliertype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."hauliertypeid",
+           t."hauliertypename"
+    FROM dbo."hauliertype" t
+    ORDER BY t."hauliertypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- HazardGroup
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/HazardGroup
+CREATE TYPE dbo."usp_gethazardgroup_row" AS ("hazardgroupid" integer, "hazardgroupname" text);
+CREATE FUNCTION dbo."usp_gethazardgroup"()
+RETURNS SETOF dbo."usp_gethazardgroup_row" LANGUAGE sql STABLE AS $$
+    SELECT t."hazardgroupid",
+           t."hazardgroupname"
+    FROM dbo."hazardgroup" t
+    ORDER BY t."hazardgroupid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- HourOfDay
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/HourOfDay
+CREATE TYPE dbo."usp_system_gethourofday_row" AS ("hourofday" text);
+CREATE FUNCTION dbo."usp_system_gethourofday"()
+RETURNS SETOF dbo."usp_system_gethourofday_row" LANGUAGE sql STABLE AS $$
+    SELECT t."hourofday"
+    FROM dbo."hourofday" t
+    ORDER BY t."hourofdayid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ImportStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ImportStatus
+CREATE TYPE dbo."usp_getimportstatus_row" AS ("importstatusid" integer, "importstatusname" text);
+CREATE FUNCTION dbo."usp_getimportstatus"()
+RETURNS SETOF dbo."usp_getimportstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."importstatusid",
+           t."importstatusname"
+    FROM dbo."importstatus" t
+    ORDER BY t."importstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- InvoiceFrequency
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/InvoiceFrequency
+CREATE TYPE dbo."usp_getinvoicefrequency_row" AS ("invoicefrequencyid" integer, "invoicefrequencyname" text);
+CREATE FUNCTION dbo."usp_getinvoicefrequency"()
+RETURNS SETOF dbo."usp_getinvoicefrequency_row" LANGUAGE sql STABLE AS $$
+    SELECT t."invoicefrequencyid",
+           t."invoicefrequencyname"
+    FROM dbo."invoicefrequency" t
+    ORDER BY t."invoicefrequencyid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- InvoiceLineType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/InvoiceLineType
+CREATE TYPE dbo."usp_getinvoicelinetype_row" AS ("internaldesc" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "isallownegativeprice" boolean, "isinvoicetomanufacturerclient" boolean, "ispricebyassettype" boolean, "pricedesc" text, "invoicelineformatname" text, "invoicepricebasisname" text, "invoicetypename" text, "nominalcode" text);
+CREATE FUNCTION dbo."usp_getinvoicelinetype"("invoicelinetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getinvoicelinetype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."internaldesc",
+           t."invoicelinetypeid",
+           t."invoicelinetypename",
+           t."isallownegativeprice",
+           t."isinvoicetomanufacturerclient",
+           t."ispricebyassettype",
+           t."pricedesc",
+           t."invoicelineformatname",
+           t."invoicepricebasisname",
+           t."invoicetypename",
+           t."nominalcode"
+    FROM dbo."invoicelinetype" t
+    WHERE ($1 IS NULL OR t."invoicelinetypeid" = $1)
+    ORDER BY t."invoicelinetypeid"
+$$;
+
+-- Silos/InvoiceLineType_List
+CREATE TYPE dbo."usp_getinvoicelinetype_list_row" AS ("invoicelineformatname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "invoicepricebasisname" text, "invoicetypename" text, "isallownegativeprice" boolean, "isinvoicetomanufacturerclient" boolean, "ispricebyassettype" boolean, "nominalcode" text, "pricedesc" text, "shortinternaldesc" text, "internaldesc" text);
+CREATE FUNCTION dbo."usp_getinvoicelinetype_list"()
+RETURNS SETOF dbo."usp_getinvoicelinetype_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."invoicelineformatname",
+           t."invoicelinetypeid",
+           t."invoicelinetypename",
+           t."invoicepricebasisname",
+           t."invoicetypename",
+           t."isallownegativeprice",
+           t."isinvoicetomanufacturerclient",
+           t."ispricebyassettype",
+           t."nominalcode",
+           t."pricedesc",
+           t."shortinternaldesc",
+           t."internaldesc"
+    FROM dbo."invoicelinetype" t
+    ORDER BY t."invoicelinetypeid"
+$$;
+
+-- Silos/InvoiceLineType_SimpleList
+CREATE TYPE dbo."usp_getinvoicelinetype_simplelist_row" AS ("invoicelinetypeid" integer, "invoicelinetypename" text, "isnotpricebyassettype" boolean, "serviceitemtypeid" integer, "iscapsreplaced" boolean);
+CREATE FUNCTION dbo."usp_getinvoicelinetype_simplelist"("serviceitemtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getinvoicelinetype_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."invoicelinetypeid",
+           t."invoicelinetypename",
+           t."isnotpricebyassettype",
+           t."serviceitemtypeid",
+           t."iscapsreplaced"
+    FROM dbo."invoicelinetype" t
+    ORDER BY t."invoicelinetypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- InvoiceType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/InvoiceType
+CREATE TYPE dbo."usp_getinvoicetype_row" AS ("invoicetypeid" integer, "invoicetypename" text, "iscredit" boolean, "isdebitorcredit" boolean, "isnotdebitorcredit" boolean);
+CREATE FUNCTION dbo."usp_getinvoicetype"("isdebitorcredit" boolean DEFAULT NULL, "isnotdebitorcredit" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getinvoicetype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."invoicetypeid",
+           t."invoicetypename",
+           t."iscredit",
+           t."isdebitorcredit",
+           t."isnotdebitorcredit"
+    FROM dbo."invoicetype" t
+    ORDER BY t."invoicetypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- LoadType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/LoadType
+CREATE TYPE dbo."usp_getloadtype_row" AS ("loadtypeid" integer, "loadtypename" text, "iscollection" boolean);
+CREATE FUNCTION dbo."usp_getloadtype"()
+RETURNS SETOF dbo."usp_getloadtype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."loadtypeid",
+           t."loadtypename",
+           t."iscollection"
+    FROM dbo."loadtype" t
+    ORDER BY t."loadtypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Location
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Location
+CREATE TYPE dbo."usp_getlocation_row" AS ("locationid" integer, "locationname" text);
+CREATE FUNCTION dbo."usp_getlocation"("locationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getlocation_row" LANGUAGE sql STABLE AS $$
+    SELECT t."locationid",
+           t."locationname"
+    FROM dbo."location" t
+    WHERE ($1 IS NULL OR t."locationid" = $1)
+    ORDER BY t."locationid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- LoginSession
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/LoginSession_Overnight
+CREATE FUNCTION dbo."usp_system_processloginsession_overnight"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessLoginSession_Overnight', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ManufactureYear
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ManufactureYear
+CREATE TYPE dbo."usp_getmanufactureyear_row" AS ("manufactureyear" integer, "manufactureyeartext" text, "isnotunknown" boolean);
+CREATE FUNCTION dbo."usp_getmanufactureyear"("isnotunknown" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmanufactureyear_row" LANGUAGE sql STABLE AS $$
+    SELECT t."manufactureyear",
+           t."manufactureyeartext",
+           t."isnotunknown"
+    FROM dbo."manufactureyear" t
+    ORDER BY t."manufactureyearid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Manufacturer
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Manufacturer
+CREATE TYPE dbo."usp_getmanufacturer_row" AS ("manufacturerid" integer, "manufacturername" text, "manufacturertext" text, "manufacturerclientid" integer, "manufacturerclientfromdate" date);
+CREATE FUNCTION dbo."usp_getmanufacturer"()
+RETURNS SETOF dbo."usp_getmanufacturer_row" LANGUAGE sql STABLE AS $$
+    SELECT t."manufacturerid",
+           t."manufacturername",
+           t."manufacturertext",
+           t."manufacturerclientid",
+           t."manufacturerclientfromdate"
+    FROM dbo."manufacturer" t
+    ORDER BY t."manufacturerid"
+$$;
+
+-- Silos/Manufacturer
+CREATE FUNCTION dbo."usp_savemanufacturer"(INOUT "manufacturerid" integer DEFAULT NULL, "manufacturername" text DEFAULT NULL, "manufacturertext" text DEFAULT NULL, "manufacturerclientid" integer DEFAULT NULL, "manufacturerclientfromdate" date DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."manufacturer" AS t ("manufacturername", "manufacturertext", "manufacturerclientid", "manufacturerclientfromdate") VALUES ($2, $3, $4, $5) RETURNING t."manufacturerid" INTO "usp_savemanufacturer"."manufacturerid";
+    ELSE
+        UPDATE dbo."manufacturer" AS t SET "manufacturername" = $2, "manufacturertext" = $3, "manufacturerclientid" = $4, "manufacturerclientfromdate" = $5 WHERE t."manufacturerid" = $1;
+    END IF;
+END $$;
+
+-- Silos/Manufacturer
+CREATE FUNCTION dbo."usp_deletemanufacturer"("manufacturerid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."manufacturer" t WHERE t."manufacturerid" = $1;
+END $$;
+
+-- Silos/Manufacturer_ByAssetModel
+CREATE TYPE dbo."usp_getmanufacturer_byassetmodel_row" AS ("assetmodelid" integer, "manufacturerid" integer, "manufacturername" text);
+CREATE FUNCTION dbo."usp_getmanufacturer_byassetmodel"()
+RETURNS SETOF dbo."usp_getmanufacturer_byassetmodel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."manufacturerid",
+           t."manufacturername"
+    FROM dbo."manufacturer" t
+    ORDER BY t."manufacturerid"
+$$;
+
+-- Silos/Manufacturer_ByModelGroupOrAssetModel
+CREATE TYPE dbo."usp_getmanufacturer_bymodelgrouporassetmodel_row" AS ("assetmodelid" integer, "manufacturerid" integer, "manufacturername" text, "modelgroupid" integer);
+CREATE FUNCTION dbo."usp_getmanufacturer_bymodelgrouporassetmodel"()
+RETURNS SETOF dbo."usp_getmanufacturer_bymodelgrouporassetmodel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."manufacturerid",
+           t."manufacturername",
+           t."modelgroupid"
+    FROM dbo."manufacturer" t
+    ORDER BY t."manufacturerid"
+$$;
+
+-- Silos/Manufacturer_InclUnknown
+CREATE TYPE dbo."usp_getmanufacturer_inclunknown_row" AS ("manufacturerid" integer, "manufacturername" text);
+CREATE FUNCTION dbo."usp_getmanufacturer_inclunknown"()
+RETURNS SETOF dbo."usp_getmanufacturer_inclunknown_row" LANGUAGE sql STABLE AS $$
+    SELECT t."manufacturerid",
+           t."manufacturername"
+    FROM dbo."manufacturer" t
+    ORDER BY t."manufacturerid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ManufacturerModel
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ManufacturerModel
+CREATE TYPE dbo."usp_getmanufacturermodel_row" AS ("assetmodelid" integer, "manufacturerid" integer, "manufacturermodelid" integer, "assettypeid" integer);
+CREATE FUNCTION dbo."usp_getmanufacturermodel"("assetmodelid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmanufacturermodel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."manufacturerid",
+           t."manufacturermodelid",
+           t."assettypeid"
+    FROM dbo."manufacturermodel" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR t."manufacturerid" = $2)
+    ORDER BY t."manufacturermodelid"
+$$;
+
+-- Silos/ManufacturerModel
+CREATE FUNCTION dbo."usp_savemanufacturermodel"("assetmodelid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, INOUT "manufacturermodelid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."manufacturermodel" AS t ("assetmodelid", "manufacturerid") VALUES ($1, $2) RETURNING t."manufacturermodelid" INTO "usp_savemanufacturermodel"."manufacturermodelid";
+    ELSE
+        UPDATE dbo."manufacturermodel" AS t SET "assetmodelid" = $1, "manufacturerid" = $2 WHERE t."manufacturermodelid" = $3;
+    END IF;
+END $$;
+
+-- Silos/ManufacturerModel
+CREATE FUNCTION dbo."usp_deletemanufacturermodel"("manufacturermodelid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."manufacturermodel" t WHERE t."manufacturermodelid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ModelGroup
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ModelGroup
+CREATE TYPE dbo."usp_getmodelgroup_row" AS ("assetmodelid" integer, "modelgroupid" integer, "modelgroupname" text, "servicecontractid" integer, "assettypeid" integer, "clientid" integer, "isforeignassetmodelgroup" boolean, "isservicecontractmodelgroup" boolean, "isrepatassetmodelgroup" boolean, "isdefault" boolean, "isactive" boolean);
+CREATE FUNCTION dbo."usp_getmodelgroup"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "modelgroupname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "isforeignassetmodelgroup" boolean DEFAULT NULL, "isrepatassetmodelgroup" boolean DEFAULT NULL, "isactive" boolean DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "isservicecontractmodelgroup" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmodelgroup_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."modelgroupid",
+           t."modelgroupname",
+           t."servicecontractid",
+           t."assettypeid",
+           t."clientid",
+           t."isforeignassetmodelgroup",
+           t."isservicecontractmodelgroup",
+           t."isrepatassetmodelgroup",
+           t."isdefault",
+           t."isactive"
+    FROM dbo."modelgroup" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+      AND ($2 IS NULL OR t."clientid" = $2)
+      AND ($3 IS NULL OR t."modelgroupid" = $3)
+      AND ($4 IS NULL OR upper(t."modelgroupname") = upper($4))
+      AND ($5 IS NULL OR t."servicecontractid" = $5)
+      AND (NOT coalesce($6, false) OR t."isforeignassetmodelgroup")
+      AND (NOT coalesce($7, false) OR t."isrepatassetmodelgroup")
+      AND (NOT coalesce($8, false) OR t."isactive")
+    ORDER BY t."modelgroupid"
+$$;
+
+-- Silos/ModelGroup
+CREATE FUNCTION dbo."usp_savemodelgroup"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "modelgroupid" integer DEFAULT NULL, "modelgroupname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "isforeignassetmodelgroup" boolean DEFAULT NULL, "isrepatassetmodelgroup" boolean DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."modelgroup" AS t ("assettypeid", "clientid", "modelgroupname", "servicecontractid", "isforeignassetmodelgroup", "isrepatassetmodelgroup", "isactive") VALUES ($1, $2, $4, $5, coalesce($6, false), coalesce($7, false), coalesce($8, false)) RETURNING t."modelgroupid" INTO "usp_savemodelgroup"."modelgroupid";
+    ELSE
+        UPDATE dbo."modelgroup" AS t SET "assettypeid" = $1, "clientid" = $2, "modelgroupname" = $4, "servicecontractid" = $5, "isforeignassetmodelgroup" = coalesce($6, false), "isrepatassetmodelgroup" = coalesce($7, false), "isactive" = coalesce($8, false) WHERE t."modelgroupid" = $3;
+    END IF;
+END $$;
+
+-- Silos/ModelGroup
+CREATE FUNCTION dbo."usp_deletemodelgroup"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "modelgroupid" integer DEFAULT NULL, "modelgroupname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "isforeignassetmodelgroup" boolean DEFAULT NULL, "isrepatassetmodelgroup" boolean DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."modelgroup" t WHERE t."modelgroupid" = $3;
+END $$;
+
+-- Silos/ModelGroup_SimpleList
+CREATE TYPE dbo."usp_getmodelgroup_simplelist_row" AS ("assetmodelid" integer, "assettypeid" integer, "clientid" integer, "consignmentclientid" integer, "isactive" boolean, "modelgroupid" integer, "modelgroupname" text, "ownerclientid" integer, "servicecontractid" integer, "workflowtypeid" integer);
+CREATE FUNCTION dbo."usp_getmodelgroup_simplelist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmodelgroup_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assettypeid",
+           t."clientid",
+           t."consignmentclientid",
+           t."isactive",
+           t."modelgroupid",
+           t."modelgroupname",
+           t."ownerclientid",
+           t."servicecontractid",
+           t."workflowtypeid"
+    FROM dbo."modelgroup" t
+    WHERE ($2 IS NULL OR t."assettypeid" = $2)
+      AND (NOT coalesce($4, false) OR t."isactive")
+      AND ($6 IS NULL OR t."servicecontractid" = $6)
+    ORDER BY t."modelgroupid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ModelGroupItem
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ModelGroupItem
+CREATE TYPE dbo."usp_getmodelgroupitem_row" AS ("assetmodelid" integer, "assettypeid" integer, "clientid" integer, "modelgroupid" integer, "modelgroupitemid" integer, "servicecontractid" integer, "isforeignassetmodelgroup" boolean, "isservicecontractmodelgroup" boolean, "isrepatassetmodelgroup" boolean, "isnotdefault" boolean);
+CREATE FUNCTION dbo."usp_getmodelgroupitem"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "isforeignassetmodelgroup" boolean DEFAULT NULL, "isservicecontractmodelgroup" boolean DEFAULT NULL, "isrepatassetmodelgroup" boolean DEFAULT NULL, "isnotdefault" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmodelgroupitem_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assettypeid",
+           t."clientid",
+           t."modelgroupid",
+           t."modelgroupitemid",
+           t."servicecontractid",
+           t."isforeignassetmodelgroup",
+           t."isservicecontractmodelgroup",
+           t."isrepatassetmodelgroup",
+           t."isnotdefault"
+    FROM dbo."modelgroupitem" t
+    WHERE ($3 IS NULL OR t."modelgroupid" = $3)
+    ORDER BY t."modelgroupitemid"
+$$;
+
+-- Silos/ModelGroupItem
+CREATE FUNCTION dbo."usp_savemodelgroupitem"("assetmodelid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, INOUT "modelgroupitemid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."modelgroupitem" AS t ("assetmodelid", "modelgroupid") VALUES ($1, $2) RETURNING t."modelgroupitemid" INTO "usp_savemodelgroupitem"."modelgroupitemid";
+    ELSE
+        UPDATE dbo."modelgroupitem" AS t SET "assetmodelid" = $1, "modelgroupid" = $2 WHERE t."modelgroupitemid" = $3;
+    END IF;
+END $$;
+
+-- Silos/ModelGroupItem
+CREATE FUNCTION dbo."usp_deletemodelgroupitem"("modelgroupitemid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."modelgroupitem" t WHERE t."modelgroupitemid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- MovementType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/MovementType_SimpleList
+CREATE TYPE dbo."usp_getmovementtype_simplelist_row" AS ("movementtypeid" integer, "movementtypename" text, "isallasset" boolean, "isallstocklocation" boolean);
+CREATE FUNCTION dbo."usp_getmovementtype_simplelist"("isallasset" boolean DEFAULT NULL, "isallstocklocation" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovementtype_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."movementtypeid",
+           t."movementtypename",
+           t."isallasset",
+           t."isallstocklocation"
+    FROM dbo."movementtype" t
+    ORDER BY t."movementtypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Movement
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Movement_AssetList
+CREATE TYPE dbo."usp_getmovement_assetlist_row" AS ("addedtext" text, "assetid" integer, "consignmentclientname" text, "fromstocklocationfullname" text, "movementid" integer, "movementtypename" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "salesorderlineid" integer, "hasstocktakeid" integer, "stocktakeid" integer, "stocktakeref" text, "chargeabledispatchorderid" integer, "chargeabledispatchorderno" text, "dispatchorderid" integer, "dispatchorderno" integer, "haschargeabledispatchorderid" integer, "hasdispatchorderid" integer, "hasdropdown" boolean);
+CREATE FUNCTION dbo."usp_getmovement_assetlist"("assetid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_assetlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."assetid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."fromstocklocationfullname",
+           t."movementid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."tostocklocationfullname",
+           t."salesorderlineid",
+           t."hasstocktakeid",
+           t."stocktakeid",
+           t."stocktakeref",
+           t."chargeabledispatchorderid",
+           t."chargeabledispatchorderno",
+           t."dispatchorderid",
+           t."dispatchorderno",
+           t."haschargeabledispatchorderid",
+           t."hasdispatchorderid",
+           t."hasdropdown"
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- Silos/Movement_CheckInMovedFromConveyorList
+CREATE TYPE dbo."usp_getmovement_checkinmovedfromconveyorlist_row" AS ("addedbyuserintials" text, "addeddatetime" timestamp, "assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "consignmentclientname" text, "iscurrentuser" boolean, "isrecent" boolean, "modelgroupname" text, "movementid" integer, "salesorderid" integer, "servicecontractname" text, "tostocklocationfullname" text, "stockcagestocklocationid" integer, "fromstocklocationname" text);
+CREATE FUNCTION dbo."usp_getmovement_checkinmovedfromconveyorlist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_checkinmovedfromconveyorlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedbyuserintials",
+           t."addeddatetime",
+           t."assetid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."iscurrentuser",
+           t."isrecent",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."movementid",
+           t."salesorderid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."tostocklocationfullname",
+           t."stockcagestocklocationid",
+           t."fromstocklocationname"
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- Silos/Movement_CheckInMovedFromConveyorWebList
+CREATE TYPE dbo."usp_getmovement_checkinmovedfromconveyorweblist_row" AS ("assetserialno" text, "movementid" integer, "clientid" integer, "webuid" integer);
+CREATE FUNCTION dbo."usp_getmovement_checkinmovedfromconveyorweblist"("webuid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_checkinmovedfromconveyorweblist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."movementid",
+           t."clientid",
+           t."webuid"
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- Silos/Movement_ConveyorList
+CREATE TYPE dbo."usp_getmovement_conveyorlist_row" AS ("addedtext" text, "assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "deliverypalletstocklocationname" text, "iscurrentuser" boolean, "isrecent" boolean, "manufacturername" text, "modelgroupname" text, "movementid" integer, "salesorderid" integer, "servicecontractname" text, "tostocklocationfullname" text, "compositeownerclientname" text);
+CREATE FUNCTION dbo."usp_getmovement_conveyorlist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_conveyorlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."assetid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."deliverypalletstocklocationname",
+           t."iscurrentuser",
+           t."isrecent",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."movementid",
+           t."salesorderid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."tostocklocationfullname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- Silos/Movement_DispatchOrderProcessedList
+CREATE TYPE dbo."usp_getmovement_dispatchorderprocessedlist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "iscurrentuser" boolean, "isrecent" boolean, "modelgroupname" text, "ownerclientname" text, "servicecontractname" text, "movementid" integer, "tostocklocationfullname" text, "addedtext" text, "toparentstocklocationid" integer, "tostocklocationid" integer, "istodispatchlayer" boolean, "assetstatusname" text, "dispatchapprovedstatusname" text, "trafficlightid" integer, "consignmentclientname" text, "stockcagestocklocationname" text, "failurecategoryname" text, "dispatchorderid" integer, "istostocklayer" boolean);
+CREATE FUNCTION dbo."usp_getmovement_dispatchorderprocessedlist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_dispatchorderprocessedlist_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."iscurrentuser",
+           t."isrecent",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."movementid",
+           t."tostocklocationfullname",
+           t."addedtext",
+           t."toparentstocklocationid",
+           t."tostocklocationid",
+           t."istodispatchlayer",
+           t."assetstatusname",
+           t."dispatchapprovedstatusname",
+           t."trafficlightid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
+           t."failurecategoryname",
+           t."dispatchorderid",
+           t."istostocklayer"
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- Silos/Movement_DispatchOrderProcessedWebList
+CREATE TYPE dbo."usp_getmovement_dispatchorderprocessedweblist_row" AS ("assetserialno" text, "movementid" integer, "webuid" integer);
+CREATE FUNCTION dbo."usp_getmovement_dispatchorderprocessedweblist"("webuid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_dispatchorderprocessedweblist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."movementid",
+           t."webuid"
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- Silos/Movement_DispatchPalletList
+CREATE TYPE dbo."usp_getmovement_dispatchpalletlist_row" AS ("addedtext" text, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "filterdispatchpalletstocklocationid" integer, "fromstocklocationfullname" text, "manufacturername" text, "movementid" integer, "movementtypename" text, "ownerclientname" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text);
+CREATE FUNCTION dbo."usp_getmovement_dispatchpalletlist"("filterdispatchpalletstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_dispatchpalletlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."filterdispatchpalletstocklocationid",
+           t."fromstocklocationfullname",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           t."movementid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."tostocklocationfullname"
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- Silos/Movement_List
+CREATE TYPE dbo."usp_getmovement_list_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "fromstocklocationfullname" text, "manufacturerid" integer, "modelgroupname" text, "movementid" integer, "movementtypeid" integer, "movementtypename" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "fromlocationid" integer, "chargeabledispatchorderid" integer, "chargeabledispatchorderno" text, "dispatchorderid" integer, "dispatchorderno" integer, "addeddatetime" timestamp, "addedbyuid" integer, "filterfromstocklocationname" text, "filtertostocklocationname" text, "addedbyuserinitals" text, "hasstocktakeid" integer, "stocktakeid" integer, "stocktakeref" text, "compositeownerclientid" integer, "compositeownerclientname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer);
+CREATE FUNCTION dbo."usp_getmovement_list"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "chargeabledispatchorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "filterfromstocklocationname" text DEFAULT NULL, "filtertostocklocationname" text DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."fromstocklocationfullname",
+           t."manufacturerid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."movementid",
+           t."movementtypeid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."tostocklocationfullname",
+           t."fromlocationid",
+           t."chargeabledispatchorderid",
+           t."chargeabledispatchorderno",
+           t."dispatchorderid",
+           t."dispatchorderno",
+           t."addeddatetime",
+           t."addedbyuid",
+           t."filterfromstocklocationname",
+           t."filtertostocklocationname",
+           t."addedbyuserinitals",
+           t."hasstocktakeid",
+           t."stocktakeid",
+           t."stocktakeref",
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."modelgroupid",
+           t."workflowtypeid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."servicecontractid"
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- Silos/Movement_ReportList
+CREATE TYPE dbo."usp_getmovement_reportlist_row" AS ("addedbyuid" integer, "addedbyuserinitals" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "chargeabledispatchorderid" integer, "chargeabledispatchorderno" text, "consignmentclientid" integer, "consignmentclientname" text, "dispatchorderid" integer, "dispatchorderno" integer, "filterfromstocklocationname" text, "filtertostocklocationname" text, "fromlocationid" integer, "fromstocklocationfullname" text, "manufacturerid" integer, "modelgroupname" text, "movementtypeid" integer, "movementtypename" text, "ownerclientid" integer, "ownerclientname" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "stocktakeref" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer);
+CREATE FUNCTION dbo."usp_getmovement_reportlist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "chargeabledispatchorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "filterfromstocklocationname" text DEFAULT NULL, "filtertostocklocationname" text DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedbyuid",
+           t."addedbyuserinitals",
+           t."addeddatetime",
+           t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."chargeabledispatchorderid",
+           t."chargeabledispatchorderno",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."dispatchorderid",
+           t."dispatchorderno",
+           t."filterfromstocklocationname",
+           t."filtertostocklocationname",
+           t."fromlocationid",
+           t."fromstocklocationfullname",
+           t."manufacturerid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."movementtypeid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."ownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."tostocklocationfullname",
+           t."stocktakeref",
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."modelgroupid",
+           t."workflowtypeid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."servicecontractid"
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- Silos/Movement_StockCageAssetList
+CREATE TYPE dbo."usp_getmovement_stockcageassetlist_row" AS ("addedtext" text, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "filterstockcagestocklocationid" integer, "fromstocklocationfullname" text, "manufacturername" text, "movementid" integer, "movementtypename" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "hasstocktakeid" integer, "stocktakeid" integer, "stocktakeref" text, "compositeownerclientname" text);
+CREATE FUNCTION dbo."usp_getmovement_stockcageassetlist"("filterstockcagestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_stockcageassetlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."filterstockcagestocklocationid",
+           t."fromstocklocationfullname",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           t."movementid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."tostocklocationfullname",
+           t."hasstocktakeid",
+           t."stocktakeid",
+           t."stocktakeref",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- Silos/Movement_StocktakeList
+CREATE TYPE dbo."usp_getmovement_stocktakelist_row" AS ("addedbyuserinitals" text, "addeddatetime" timestamp, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "fromstocklocationfullname" text, "modelgroupname" text, "movementid" integer, "movementtypename" text, "servicecontractname" text, "stocktakeid" integer, "tostocklocationfullname" text, "trafficlightid" integer, "stocktakestocklocationid" integer, "stocktakeitemstatusname" text, "compositeownerclientname" text, "dispatchorderno" integer);
+CREATE FUNCTION dbo."usp_getmovement_stocktakelist"("stocktakeid" integer DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_stocktakelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedbyuserinitals",
+           t."addeddatetime",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."fromstocklocationfullname",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."movementid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."stocktakeid",
+           t."tostocklocationfullname",
+           t."trafficlightid",
+           t."stocktakestocklocationid",
+           t."stocktakeitemstatusname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."dispatchorderno"
+    FROM dbo."movement" t
+    ORDER BY t."movementid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- NominalCode
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/NominalCode
+CREATE TYPE dbo."usp_getnominalcode_row" AS ("isactive" boolean, "lastupdatedtext" text, "nominalcode" text, "nominalcodeid" integer, "nominalname" text, "nominalfullname" text);
+CREATE FUNCTION dbo."usp_getnominalcode"("isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getnominalcode_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isactive",
+           t."lastupdatedtext",
+           t."nominalcode",
+           t."nominalcodeid",
+           t."nominalname",
+           t."nominalfullname"
+    FROM dbo."nominalcode" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+    ORDER BY t."nominalcodeid"
+$$;
+
+-- Silos/NominalCode
+CREATE FUNCTION dbo."usp_savenominalcode"("isactive" boolean DEFAULT NULL, "nominalcode" text DEFAULT NULL, INOUT "nominalcodeid" integer DEFAULT NULL, "nominalname" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."nominalcode" AS t ("isactive", "nominalcode", "nominalname") VALUES (coalesce($1, false), $2, $4) RETURNING t."nominalcodeid" INTO "usp_savenominalcode"."nominalcodeid";
+    ELSE
+        UPDATE dbo."nominalcode" AS t SET "isactive" = coalesce($1, false), "nominalcode" = $2, "nominalname" = $4 WHERE t."nominalcodeid" = $3;
+    END IF;
+END $$;
+
+-- Silos/NominalCode
+CREATE FUNCTION dbo."usp_deletenominalcode"("nominalcodeid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."nominalcode" t WHERE t."nominalcodeid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Overnight
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Overnight
+CREATE FUNCTION dbo."usp_system_processovernight"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessOvernight', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Permissions
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- PickList
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/PickList
+CREATE TYPE dbo."usp_getpicklist_row" AS ("addedtext" text, "confirmedtext" text, "picklistid" integer, "fromlocationid" integer, "tolocationid" integer, "pickdate" date, "lastupdatedtext" text, "picklistref" text, "subtitletext" text, "haspicklistitem" boolean, "pickliststatusname" text, "trafficlightid" integer, "iscancelled" boolean, "stocklocationmovementcount" integer, "fromstocklocationid" integer, "iscomplete" boolean, "notes" text, "tostocklocationid" integer, "vehiclereg" text, "completedtext" text, "picklistitemcount" integer, "abortedtext" text, "cancelledtext" boolean, "isinbound" boolean, "isnotcomplete" boolean, "isoutbound" boolean, "isnotcancelled" boolean, "isaborted" boolean, "isnotaborted" boolean, "isopen" boolean, "fromlocationname" text, "tolocationname" text, "fromstocklocationname" text, "tostocklocationname" text, "islocked" boolean);
+CREATE FUNCTION dbo."usp_getpicklist"("picklistid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getpicklist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."confirmedtext",
+           t."picklistid",
+           t."fromlocationid",
+           t."tolocationid",
+           t."pickdate",
+           t."lastupdatedtext",
+           t."picklistref",
+           t."subtitletext",
+           t."haspicklistitem",
+           t."pickliststatusname",
+           t."trafficlightid",
+           t."iscancelled",
+           (SELECT count(*)::int FROM dbo."stocklocationmovement" x WHERE x."picklistid" = t."picklistid"),
+           t."fromstocklocationid",
+           t."iscomplete",
+           t."notes",
+           t."tostocklocationid",
+           t."vehiclereg",
+           t."completedtext",
+           (SELECT count(*)::int FROM dbo."picklistitem" x WHERE x."picklistid" = t."picklistid"),
+           t."abortedtext",
+           t."cancelledtext",
+           t."isinbound",
+           t."isnotcomplete",
+           t."isoutbound",
+           t."isnotcancelled",
+           t."isaborted",
+           t."isnotaborted",
+           t."isopen",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationid"),
+           t."islocked"
+    FROM dbo."picklist" t
+    WHERE ($1 IS NULL OR t."picklistid" = $1)
+    ORDER BY t."picklistid"
+$$;
+
+-- Silos/PickList
+CREATE FUNCTION dbo."usp_savepicklist"(INOUT "picklistid" integer DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "fromstocklocationid" integer DEFAULT NULL, "notes" text DEFAULT NULL, "tostocklocationid" integer DEFAULT NULL, "vehiclereg" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."picklist" AS t ("fromlocationid", "tolocationid", "fromstocklocationid", "notes", "tostocklocationid", "vehiclereg") VALUES ($2, $3, $4, $5, $6, $7) RETURNING t."picklistid" INTO "usp_savepicklist"."picklistid";
+    ELSE
+        UPDATE dbo."picklist" AS t SET "fromlocationid" = $2, "tolocationid" = $3, "fromstocklocationid" = $4, "notes" = $5, "tostocklocationid" = $6, "vehiclereg" = $7 WHERE t."picklistid" = $1;
+    END IF;
+END $$;
+
+-- Silos/PickList_Abort
+CREATE FUNCTION dbo."usp_processpicklist_abort"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Abort', "usp_processpicklist_abort"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/PickList_Cancel
+CREATE FUNCTION dbo."usp_processpicklist_cancel"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Cancel', "usp_processpicklist_cancel"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/PickList_Complete
+CREATE FUNCTION dbo."usp_processpicklist_complete"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Complete', "usp_processpicklist_complete"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/PickList_Confirm
+CREATE FUNCTION dbo."usp_processpicklist_confirm"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Confirm', "usp_processpicklist_confirm"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/PickList_List
+CREATE TYPE dbo."usp_getpicklist_list_row" AS ("picklistid" integer, "fromlocationid" integer, "fromlocationname" text, "tolocationid" integer, "tolocationname" text, "pickdate" date, "picklistref" text, "trafficlightid" integer, "pickliststatusname" text, "picklistitem_handlingunitcount" integer, "picklistitem_stockcagecount" integer, "filterhandlingunitstocklocationname" text, "filterstockcagestocklocationname" text, "fromstocklocationid" integer, "fromstocklocationname" text, "tostocklocationid" integer, "tostocklocationname" text, "vehiclereg" text, "filterpickliststatusid" integer, "filterdispatchpalletstocklocationname" text, "picklistitem_dispatchpalletcount" integer, "filterdeliverypalletstocklocationname" text, "picklistitem_deliverypalletcount" integer);
+CREATE FUNCTION dbo."usp_getpicklist_list"("fromlocationid" integer DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "picklistref" text DEFAULT NULL, "datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "filterhandlingunitstocklocationname" text DEFAULT NULL, "filterstockcagestocklocationname" text DEFAULT NULL, "fromstocklocationid" integer DEFAULT NULL, "tostocklocationid" integer DEFAULT NULL, "filterpickliststatusid" integer DEFAULT NULL, "filterdispatchpalletstocklocationname" text DEFAULT NULL, "filterdeliverypalletstocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getpicklist_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."picklistid",
+           t."fromlocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
+           t."tolocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
+           t."pickdate",
+           t."picklistref",
+           t."trafficlightid",
+           t."pickliststatusname",
+           t."picklistitem_handlingunitcount",
+           t."picklistitem_stockcagecount",
+           t."filterhandlingunitstocklocationname",
+           t."filterstockcagestocklocationname",
+           t."fromstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationid"),
+           t."tostocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationid"),
+           t."vehiclereg",
+           t."filterpickliststatusid",
+           t."filterdispatchpalletstocklocationname",
+           t."picklistitem_dispatchpalletcount",
+           t."filterdeliverypalletstocklocationname",
+           t."picklistitem_deliverypalletcount"
+    FROM dbo."picklist" t
+    WHERE ($1 IS NULL OR t."fromlocationid" = $1)
+      AND ($2 IS NULL OR t."tolocationid" = $2)
+      AND ($8 IS NULL OR t."fromstocklocationid" = $8)
+      AND ($9 IS NULL OR t."tostocklocationid" = $9)
+    ORDER BY t."picklistid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- PickListItem
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/PickListItem
+CREATE TYPE dbo."usp_getpicklistitem_row" AS ("picklistid" integer, "picklistitemid" integer, "itemstocklocationname" text, "isunexpected" boolean);
+CREATE FUNCTION dbo."usp_getpicklistitem"("picklistitemid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getpicklistitem_row" LANGUAGE sql STABLE AS $$
+    SELECT t."picklistid",
+           t."picklistitemid",
+           t."itemstocklocationname",
+           t."isunexpected"
+    FROM dbo."picklistitem" t
+    WHERE ($1 IS NULL OR t."picklistitemid" = $1)
+    ORDER BY t."picklistitemid"
+$$;
+
+-- Silos/PickListItem
+CREATE FUNCTION dbo."usp_savepicklistitem"("picklistid" integer DEFAULT NULL, INOUT "picklistitemid" integer DEFAULT NULL, "itemstocklocationname" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."picklistitem" AS t ("picklistid", "itemstocklocationname") VALUES ($1, $3) RETURNING t."picklistitemid" INTO "usp_savepicklistitem"."picklistitemid";
+    ELSE
+        UPDATE dbo."picklistitem" AS t SET "picklistid" = $1, "itemstocklocationname" = $3 WHERE t."picklistitemid" = $2;
+    END IF;
+END $$;
+
+-- Silos/PickListItem_Abort
+CREATE FUNCTION dbo."usp_processpicklistitem_abort"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickListItem_Abort', NULL, NULL);
+END $$;
+
+-- Silos/PickListItem_DispatchOrderStockLocation
+CREATE TYPE dbo."usp_getpicklistitem_dispatchorderstocklocation_row" AS ("itemstocklocationname" text, "alldispatchorderassetcount" integer);
+CREATE FUNCTION dbo."usp_getpicklistitem_dispatchorderstocklocation"("itemstocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getpicklistitem_dispatchorderstocklocation_row" LANGUAGE sql STABLE AS $$
+    SELECT t."itemstocklocationname",
+           t."alldispatchorderassetcount"
+    FROM dbo."picklistitem" t
+    WHERE ($1 IS NULL OR upper(t."itemstocklocationname") = upper($1))
+    ORDER BY t."picklistitemid"
+$$;
+
+-- Silos/PickListItem_List
+CREATE TYPE dbo."usp_getpicklistitem_list_row" AS ("fromstocklocationname" text, "itemstocklocationid" integer, "itemstocklocationname" text, "lastupdatedtext" text, "picklistid" integer, "picklistitemid" integer, "picklistitemstatusname" text, "trafficlightid" integer, "ishandlingunit" boolean, "isstockcage" boolean, "isoutbound" boolean, "isaborted" boolean, "ismissing" boolean, "picklistitemstatusid" integer, "isdispatchpallet" boolean, "isdeliverypallet" boolean, "salesorderid" integer);
+CREATE FUNCTION dbo."usp_getpicklistitem_list"("picklistid" integer DEFAULT NULL, "picklistitemstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getpicklistitem_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."fromstocklocationname",
+           t."itemstocklocationid",
+           t."itemstocklocationname",
+           t."lastupdatedtext",
+           t."picklistid",
+           t."picklistitemid",
+           (SELECT x."picklistitemstatusname" FROM dbo."picklistitemstatus" x WHERE x."picklistitemstatusid" = t."picklistitemstatusid"),
+           t."trafficlightid",
+           t."ishandlingunit",
+           t."isstockcage",
+           t."isoutbound",
+           t."isaborted",
+           t."ismissing",
+           t."picklistitemstatusid",
+           t."isdispatchpallet",
+           t."isdeliverypallet",
+           t."salesorderid"
+    FROM dbo."picklistitem" t
+    WHERE ($1 IS NULL OR t."picklistid" = $1)
+    ORDER BY t."picklistitemid"
+$$;
+
+-- Silos/PickListItem_Missing
+CREATE FUNCTION dbo."usp_processpicklistitem_missing"("picklistitemid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickListItem_Missing', "usp_processpicklistitem_missing"."picklistitemid", '@PickListItemID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/PickListItem_Received
+CREATE FUNCTION dbo."usp_processpicklistitem_received"("itemstocklocationname" text DEFAULT NULL, INOUT "picklistitemid" integer DEFAULT NULL, "isunexpected" boolean DEFAULT NULL, "picklistid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."picklistitem" AS t ("itemstocklocationname", "isunexpected", "picklistid") VALUES ($1, coalesce($3, false), $4) RETURNING t."picklistitemid" INTO "usp_processpicklistitem_received"."picklistitemid";
+    ELSE
+        UPDATE dbo."picklistitem" AS t SET "itemstocklocationname" = coalesce($1, t."itemstocklocationname"), "isunexpected" = coalesce($3, false), "picklistid" = coalesce($4, t."picklistid") WHERE t."picklistitemid" = $2;
+    END IF;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickListItem_Received', "usp_processpicklistitem_received"."picklistitemid", '@ItemStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@PickListItemID=' || coalesce($2::text, 'NULL') || ', ' || '@IsUnexpected=' || coalesce($3::text, 'NULL') || ', ' || '@PickListID=' || coalesce($4::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- PickListItemStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/PickListItemStatus
+CREATE TYPE dbo."usp_getpicklistitemstatus_row" AS ("picklistitemstatusid" integer, "picklistitemstatusname" text);
+CREATE FUNCTION dbo."usp_getpicklistitemstatus"()
+RETURNS SETOF dbo."usp_getpicklistitemstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."picklistitemstatusid",
+           t."picklistitemstatusname"
+    FROM dbo."picklistitemstatus" t
+    ORDER BY t."picklistitemstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- PickListStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/PickListStatus
+CREATE TYPE dbo."usp_getpickliststatus_row" AS ("pickliststatusid" integer, "pickliststatusname" text);
+CREATE FUNCTION dbo."usp_getpickliststatus"()
+RETURNS SETOF dbo."usp_getpickliststatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."pickliststatusid",
+           t."pickliststatusname"
+    FROM dbo."pickliststatus" t
+    ORDER BY t."pickliststatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RefreshIndexes
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RefreshIndexes
+CREATE FUNCTION dbo."usp_admin_processrefreshindexes"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_Admin_ProcessRefreshIndexes', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RefreshViews
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RefreshViews
+CREATE FUNCTION dbo."usp_admin_processrefreshviews"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_Admin_ProcessRefreshViews', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RemoteServer
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RemoteServer
+CREATE FUNCTION dbo."usp_system_saveremoteserver"("adminname" text DEFAULT NULL, "displayname" text DEFAULT NULL, "emailsignature" text DEFAULT NULL, "issecure" boolean DEFAULT NULL, "loginpassword" text DEFAULT NULL, "port" integer DEFAULT NULL, INOUT "remoteserverid" integer DEFAULT NULL, "rootfolder" text DEFAULT NULL, "servername" text DEFAULT NULL, "servertypeid" integer DEFAULT NULL, "uncfolder" text DEFAULT NULL, "username" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $7 IS NULL OR $7 = 0 THEN
+        INSERT INTO dbo."remoteserver" AS t ("remoteserverid", "adminname", "displayname", "emailsignature", "issecure", "loginpassword", "port", "rootfolder", "servername", "servertypeid", "uncfolder", "username") VALUES ((SELECT coalesce(max(x."remoteserverid"), 0) + 1 FROM dbo."remoteserver" x), $1, $2, $3, coalesce($4, false), $5, $6, $8, $9, $10, $11, $12) RETURNING t."remoteserverid" INTO "usp_system_saveremoteserver"."remoteserverid";
+    ELSE
+        UPDATE dbo."remoteserver" AS t SET "adminname" = $1, "displayname" = $2, "emailsignature" = $3, "issecure" = coalesce($4, false), "loginpassword" = $5, "port" = $6, "rootfolder" = $8, "servername" = $9, "servertypeid" = $10, "uncfolder" = $11, "username" = $12 WHERE t."remoteserverid" = $7;
+    END IF;
+END $$;
+
+-- Silos/RemoteServer
+CREATE FUNCTION dbo."usp_system_deleteremoteserver"("remoteserverid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."remoteserver" t WHERE t."remoteserverid" = $1;
+END $$;
+
+-- Silos/RemoteServer_UpdateScript
+CREATE TYPE dbo."usp_system_getremoteserver_updatescript_row" AS ("updatescript" text);
+CREATE FUNCTION dbo."usp_system_getremoteserver_updatescript"()
+RETURNS SETOF dbo."usp_system_getremoteserver_updatescript_row" LANGUAGE sql STABLE AS $$
+    SELECT t."updatescript"
+    FROM dbo."remoteserver" t
+    ORDER BY t."remoteserverid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RemoteServerType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RemoteServerType
+CREATE TYPE dbo."usp_system_getremoteservertype_row" AS ("adminname" text, "isblob" boolean, "isemail" boolean, "isfileserver" boolean, "isftp" boolean, "ismailserver" boolean, "separatorchar" text, "servertypeid" integer, "servertypename" text, "issftp" boolean);
+CREATE FUNCTION dbo."usp_system_getremoteservertype"()
+RETURNS SETOF dbo."usp_system_getremoteservertype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."adminname",
+           t."isblob",
+           t."isemail",
+           t."isfileserver",
+           t."isftp",
+           t."ismailserver",
+           t."separatorchar",
+           t."servertypeid",
+           t."servertypename",
+           t."issftp"
+    FROM dbo."remoteservertype" t
+    ORDER BY t."servertypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RepatAssetAction
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RepatAssetAction
+CREATE TYPE dbo."usp_getrepatassetaction_row" AS ("actiontext" text, "hasrepatassetactionimport_invalidimport" boolean, "hasrepatassetactionimport_validimport" boolean, "ownerclientid" integer, "repatassetactionid" integer, "repatassetactionimport_invalidcount" integer, "repatassetactionimport_validcount" integer, "ownerclientname" text, "claimownershipynanswer_isyes" text, "claimownershipynanswerid" integer, "claimownershipynanswer_isno" text, "claimownershipynanswername" text, "salesorderlinechangelogcount" integer, "commitedtext" text);
+CREATE FUNCTION dbo."usp_getrepatassetaction"("repatassetactionid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getrepatassetaction_row" LANGUAGE sql STABLE AS $$
+    SELECT t."actiontext",
+           t."hasrepatassetactionimport_invalidimport",
+           t."hasrepatassetactionimport_validimport",
+           t."ownerclientid",
+           t."repatassetactionid",
+           t."repatassetactionimport_invalidcount",
+           t."repatassetactionimport_validcount",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."claimownershipynanswer_isyes",
+           t."claimownershipynanswerid",
+           t."claimownershipynanswer_isno",
+           (SELECT x."ynanswername" FROM dbo."ynanswer" x WHERE x."ynanswerid" = t."claimownershipynanswerid"),
+           t."salesorderlinechangelogcount",
+           t."commitedtext"
+    FROM dbo."repatassetaction" t
+    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
+    ORDER BY t."repatassetactionid"
+$$;
+
+-- Silos/RepatAssetAction
+CREATE FUNCTION dbo."usp_saverepatassetaction"("actiontext" text DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, INOUT "repatassetactionid" integer DEFAULT NULL, "claimownershipynanswerid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."repatassetaction" AS t ("actiontext", "ownerclientid", "claimownershipynanswerid") VALUES ($1, $2, $4) RETURNING t."repatassetactionid" INTO "usp_saverepatassetaction"."repatassetactionid";
+    ELSE
+        UPDATE dbo."repatassetaction" AS t SET "actiontext" = $1, "ownerclientid" = $2, "claimownershipynanswerid" = $4 WHERE t."repatassetactionid" = $3;
+    END IF;
+END $$;
+
+-- Silos/RepatAssetAction
+CREATE FUNCTION dbo."usp_deleterepatassetaction"("repatassetactionid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."repatassetaction" t WHERE t."repatassetactionid" = $1;
+END $$;
+
+-- Silos/RepatAssetAction_Commit
+CREATE FUNCTION dbo."usp_processrepatassetaction_commit"("repatassetactionid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetAction_Commit', "usp_processrepatassetaction_commit"."repatassetactionid", '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/RepatAssetAction_InvalidImport
+CREATE TYPE dbo."usp_getrepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "rowno" integer, "shorterrormessage" text, "repatassetactionid" integer, "repatassetactionimportid" integer);
+CREATE FUNCTION dbo."usp_getrepatassetaction_invalidimport"()
+RETURNS SETOF dbo."usp_getrepatassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."errormessage",
+           t."rowno",
+           t."shorterrormessage",
+           t."repatassetactionid",
+           t."repatassetactionimportid"
+    FROM dbo."repatassetaction" t
+    ORDER BY t."repatassetactionid"
+$$;
+
+-- Silos/RepatAssetAction_List
+CREATE TYPE dbo."usp_getrepatassetaction_list_row" AS ("ownerclientid" integer, "ownerclientname" text, "repatassetactionid" integer, "addedtext" text, "importstatusname" text, "trafficlightid" integer, "shortactiontext" text, "importstatusid" integer);
+CREATE FUNCTION dbo."usp_getrepatassetaction_list"()
+RETURNS SETOF dbo."usp_getrepatassetaction_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."ownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."repatassetactionid",
+           t."addedtext",
+           (SELECT x."importstatusname" FROM dbo."importstatus" x WHERE x."importstatusid" = t."importstatusid"),
+           t."trafficlightid",
+           t."shortactiontext",
+           t."importstatusid"
+    FROM dbo."repatassetaction" t
+    ORDER BY t."repatassetactionid"
+$$;
+
+-- Silos/RepatAssetAction_ValidImport
+CREATE TYPE dbo."usp_getrepatassetaction_validimport_row" AS ("assetserialno" text, "rowno" integer, "repatassetactionid" integer, "repatassetactionimportid" integer, "suggestedownerclientid" integer, "suggestedownerclientname" text);
+CREATE FUNCTION dbo."usp_getrepatassetaction_validimport"("repatassetactionid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getrepatassetaction_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."rowno",
+           t."repatassetactionid",
+           t."repatassetactionimportid",
+           t."suggestedownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
+    FROM dbo."repatassetaction" t
+    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
+    ORDER BY t."repatassetactionid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RepatAssetActionFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RepatAssetActionFile
+CREATE TYPE dbo."usp_getrepatassetactionfile_row" AS ("filerefid" integer, "repatassetactionfileid" integer, "repatassetactionid" integer, "addedtext" text, "filesubtypename" text, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getrepatassetactionfile"("repatassetactionid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getrepatassetactionfile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."filerefid",
+           t."repatassetactionfileid",
+           t."repatassetactionid",
+           t."addedtext",
+           t."filesubtypename",
+           t."filereffullname"
+    FROM dbo."repatassetactionfile" t
+    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
+    ORDER BY t."repatassetactionfileid"
+$$;
+
+-- Silos/RepatAssetActionFile
+CREATE FUNCTION dbo."usp_saverepatassetactionfile"("filerefid" integer DEFAULT NULL, INOUT "repatassetactionfileid" integer DEFAULT NULL, "repatassetactionid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."repatassetactionfile" AS t ("filerefid", "repatassetactionid") VALUES ($1, $3) RETURNING t."repatassetactionfileid" INTO "usp_saverepatassetactionfile"."repatassetactionfileid";
+    ELSE
+        UPDATE dbo."repatassetactionfile" AS t SET "filerefid" = $1, "repatassetactionid" = $3 WHERE t."repatassetactionfileid" = $2;
+    END IF;
+END $$;
+
+-- Silos/RepatAssetActionFile
+CREATE FUNCTION dbo."usp_deleterepatassetactionfile"("repatassetactionfileid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."repatassetactionfile" t WHERE t."repatassetactionfileid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RepatAssetActionImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RepatAssetActionImport_Delete
+CREATE FUNCTION dbo."usp_processrepatassetactionimport_delete"("repatassetactionid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."repatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."repatassetactionid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetActionImport_Delete', NULL, '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/RepatAssetActionImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processrepatassetactionimport_deleteinvalid"("repatassetactionid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."repatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."repatassetactionid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetActionImport_DeleteInvalid', NULL, '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/RepatAssetActionImport_Validate
+CREATE FUNCTION dbo."usp_processrepatassetactionimport_validate"("repatassetactionid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetActionImport_Validate', NULL, '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RepatAssetAllOwner
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RepatAssetAllOwner_RecipientList
+CREATE TYPE dbo."usp_getrepatassetallowner_recipientlist_row" AS ("emailaddress" text, "isbcc" boolean, "iscc" boolean, "displayname" text, "isexternal" boolean);
+CREATE FUNCTION dbo."usp_getrepatassetallowner_recipientlist"("isexternal" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getrepatassetallowner_recipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."emailaddress",
+           t."isbcc",
+           t."iscc",
+           t."displayname",
+           t."isexternal"
+    FROM dbo."repatassetallowner" t
+    ORDER BY t."repatassetallownerid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RepatAssetDecision
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RepatAssetDecision
+CREATE TYPE dbo."usp_getrepatassetdecision_row" AS ("clientid" integer, "istransfer" boolean, "repatassetdecisionid" integer, "repatassetdecisionname" text);
+CREATE FUNCTION dbo."usp_getrepatassetdecision"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getrepatassetdecision_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."istransfer",
+           t."repatassetdecisionid",
+           t."repatassetdecisionname"
+    FROM dbo."repatassetdecision" t
+    ORDER BY t."repatassetdecisionid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RepatAssetStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RepatAssetStatus
+CREATE TYPE dbo."usp_getrepatassetstatus_row" AS ("repatassetstatusid" integer, "repatassetstatusname" text);
+CREATE FUNCTION dbo."usp_getrepatassetstatus"()
+RETURNS SETOF dbo."usp_getrepatassetstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."repatassetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."repatassetstatusid")
+    FROM dbo."repatassetstatus" t
+    ORDER BY t."repatassetstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RepatAsset
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/RepatAsset_SuggestedOwnerRecipientList
+CREATE TYPE dbo."usp_getrepatasset_suggestedownerrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "suggestedownerclientid" integer, "isexternal" boolean);
+CREATE FUNCTION dbo."usp_getrepatasset_suggestedownerrecipientlist"("suggestedownerclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getrepatasset_suggestedownerrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."displayname",
+           t."emailaddress",
+           t."isbcc",
+           t."iscc",
+           t."suggestedownerclientid",
+           t."isexternal"
+    FROM dbo."repatasset" t
+    ORDER BY t."repatassetid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ReportFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ReportFile
+CREATE TYPE dbo."usp_getreportfile_row" AS ("clientid" integer, "filerefid" integer, "reportfileid" integer, "reporttypeid" integer, "reporttypename" text, "ismonth" boolean, "isweek" boolean, "isactive" boolean, "reportstatusname" text, "trafficlightid" integer, "clientname" text, "hasfileref" boolean, "lastupdateddatetime" timestamp, "isnotactive" boolean, "daterangetext" text, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getreportfile"("clientid" integer DEFAULT NULL, "reporttypeid" integer DEFAULT NULL, "ismonth" boolean DEFAULT NULL, "isweek" boolean DEFAULT NULL, "isactive" boolean DEFAULT NULL, "datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL)
+RETURNS SETOF dbo."usp_getreportfile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."filerefid",
+           t."reportfileid",
+           t."reporttypeid",
+           (SELECT x."reporttypename" FROM dbo."reporttype" x WHERE x."reporttypeid" = t."reporttypeid"),
+           t."ismonth",
+           t."isweek",
+           t."isactive",
+           t."reportstatusname",
+           t."trafficlightid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."hasfileref",
+           t."lastupdateddatetime",
+           t."isnotactive",
+           t."daterangetext",
+           t."filereffullname"
+    FROM dbo."reportfile" t
+    WHERE (NOT coalesce($5, false) OR t."isactive")
+    ORDER BY t."reportfileid"
+$$;
+
+-- Silos/ReportFile_FileRefID
+CREATE FUNCTION dbo."usp_savereportfile_filerefid"("filerefid" integer DEFAULT NULL, INOUT "reportfileid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."reportfile" AS t ("filerefid") VALUES ($1) RETURNING t."reportfileid" INTO "usp_savereportfile_filerefid"."reportfileid";
+    ELSE
+        UPDATE dbo."reportfile" AS t SET "filerefid" = $1 WHERE t."reportfileid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ReportFile_IsActive
+CREATE FUNCTION dbo."usp_savereportfile_isactive"("isactive" boolean DEFAULT NULL, INOUT "reportfileid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."reportfile" AS t ("isactive") VALUES (coalesce($1, false)) RETURNING t."reportfileid" INTO "usp_savereportfile_isactive"."reportfileid";
+    ELSE
+        UPDATE dbo."reportfile" AS t SET "isactive" = coalesce($1, false) WHERE t."reportfileid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ReportFile_Pending
+CREATE TYPE dbo."usp_getreportfile_pending_row" AS ("clientid" integer, "clientref" text, "fromdate" date, "reportfileid" integer, "reporttypeid" integer, "reporttypename" text, "todate" date, "daterangetext" text, "ismonth" boolean);
+CREATE FUNCTION dbo."usp_getreportfile_pending"()
+RETURNS SETOF dbo."usp_getreportfile_pending_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientref",
+           t."fromdate",
+           t."reportfileid",
+           t."reporttypeid",
+           (SELECT x."reporttypename" FROM dbo."reporttype" x WHERE x."reporttypeid" = t."reporttypeid"),
+           t."todate",
+           t."daterangetext",
+           t."ismonth"
+    FROM dbo."reportfile" t
+    ORDER BY t."reportfileid"
+$$;
+
+-- Silos/ReportFile_Refresh
+CREATE FUNCTION dbo."usp_processreportfile_refresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessReportFile_Refresh', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ReportType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ReportType
+CREATE TYPE dbo."usp_getreporttype_row" AS ("reporttypeid" integer, "reporttypename" text);
+CREATE FUNCTION dbo."usp_getreporttype"()
+RETURNS SETOF dbo."usp_getreporttype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."reporttypeid",
+           t."reporttypename"
+    FROM dbo."reporttype" t
+    ORDER BY t."reporttypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ReturnReason
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ReturnReason
+CREATE TYPE dbo."usp_getreturnreason_row" AS ("isactive" boolean, "lastupdatedtext" text, "returnreasonid" integer, "returnreasonname" text, "isnotunknown" boolean);
+CREATE FUNCTION dbo."usp_getreturnreason"()
+RETURNS SETOF dbo."usp_getreturnreason_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isactive",
+           t."lastupdatedtext",
+           t."returnreasonid",
+           t."returnreasonname",
+           t."isnotunknown"
+    FROM dbo."returnreason" t
+    ORDER BY t."returnreasonid"
+$$;
+
+-- Silos/ReturnReason
+CREATE FUNCTION dbo."usp_savereturnreason"("isactive" boolean DEFAULT NULL, INOUT "returnreasonid" integer DEFAULT NULL, "returnreasonname" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."returnreason" AS t ("isactive", "returnreasonname") VALUES (coalesce($1, false), $3) RETURNING t."returnreasonid" INTO "usp_savereturnreason"."returnreasonid";
+    ELSE
+        UPDATE dbo."returnreason" AS t SET "isactive" = coalesce($1, false), "returnreasonname" = $3 WHERE t."returnreasonid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ReturnReason
+CREATE FUNCTION dbo."usp_deletereturnreason"("returnreasonid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."returnreason" t WHERE t."returnreasonid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- RevokeAndGrant
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- RowSecurity
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- SIMIMEI
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SIMIMEI_RecoveryList
+CREATE TYPE dbo."usp_getsimimei_recoverylist_row" AS ("assetserialno" text, "consignmentclientid" integer, "consignmentclientname" text, "recoverydate" date, "salesorderlineid" integer, "simimeino" text);
+CREATE FUNCTION dbo."usp_getsimimei_recoverylist"("dbsearchtext" text DEFAULT NULL, "recoveryfromdate" date DEFAULT NULL, "recoverytodate" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsimimei_recoverylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."recoverydate",
+           t."salesorderlineid",
+           t."simimeino"
+    FROM dbo."simimei" t
+    ORDER BY t."simimeiid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SQLRoleMember
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- SQLUser
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrder
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrder
+CREATE TYPE dbo."usp_getsalesorder_row" AS ("consignmentclientid" integer, "isnonconforming" boolean, "originatorclientid" integer, "salesorderid" integer, "salesorderlinecount" integer, "salesorderno" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "unloadedweight" numeric, "weighbridgeticketno" integer, "salesorderfullname" text, "orderdatetime" timestamp, "consignmentclientname" text, "originatorclientname" text, "actualdeliverydatetime" timestamp, "trafficlightid" integer, "ischeckedin" boolean, "isnotcheckedin" boolean, "salesorderlinenotcheckedincount" integer, "salesorderstatusid" integer, "actualdeliverytext" text, "addedtext" text, "cancelledtext" boolean, "checkedintext" text, "confirmedtext" text, "lastupdatedtext" text, "weighbridgeticketname" text, "salesorderlineforeignassetcount" integer, "locationid" integer, "locationname" text, "istransfer" boolean, "salesorderlineimport_invalidcount" integer, "salesorderlineimport_validcount" integer, "hasinvalidimport" boolean, "hasvalidimport" boolean, "collectionaddressid" integer, "hassalesorderline" boolean, "hasnosalesorderlineimport" boolean, "hassalesorderlineimport" boolean, "hasnodisposal" boolean, "hasnorepatriation" boolean, "hasnotriagerefurbishment" boolean, "disposalreportsenttext" text, "repatriationreportsenttext" text, "triageconsignmentreportsenttext" text, "triageoriginatorreportsenttext" text, "hasmissingrepatriationnotification" boolean, "expectedpalletcount" integer, "hasnoforeignassetsalesorderline" boolean, "hasnomissingsalesorderline" boolean, "ischargeable" boolean, "nonconformancenotes" text, "ordernotes" text, "hasalldeliverypalletcheckedin" boolean, "salesordertransferlinecount" integer, "salesordertransferlineimport_invalidcount" integer, "salesordertransferlineimport_validcount" integer, "hasinvalidtransferimport" boolean, "hasnosalesordertransferlineimport" boolean, "hassalesordertransferlineimport" boolean, "hasvalidtransferimport" boolean, "hassalesordertransferline" boolean, "isopentransfer" boolean, "salesordertypeid" integer, "salesordertypename" text, "salesorderstatusname" text, "isincoming" boolean, "isconsignmentclientowner" boolean, "isrepatriationtransfer" boolean, "isservicecontracttransfer" boolean, "repatriatedfromclientid" integer, "repatriatedfromclientname" text, "salesorderfilecount" integer, "isquarantinetransferadd" boolean, "isquarantinetransferremove" boolean, "salesorderassettypecount" integer, "isinvalidservicecontracttransfer" boolean, "hasconsignmentsummaryrecipient" boolean, "hasoriginatorsummaryrecipient" boolean, "salesorderloadid" integer, "deliverypalletcount" integer, "transportcost" numeric, "clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "isinvoicegroup" boolean, "isconfirmed" boolean, "isnotconfirmed" boolean, "isthn" boolean, "isthnandisincoming" boolean, "isnotincoming" boolean);
+CREATE FUNCTION dbo."usp_getsalesorder"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           t."isnonconforming",
+           t."originatorclientid",
+           t."salesorderid",
+           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."salesorderid" = t."salesorderid"),
+           t."salesorderno",
+           t."scheduledcollectiondate",
+           t."scheduleddeliverydate",
+           t."unloadedweight",
+           t."weighbridgeticketno",
+           t."salesorderfullname",
+           t."orderdatetime",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."actualdeliverydatetime",
+           t."trafficlightid",
+           t."ischeckedin",
+           t."isnotcheckedin",
+           t."salesorderlinenotcheckedincount",
+           t."salesorderstatusid",
+           t."actualdeliverytext",
+           t."addedtext",
+           t."cancelledtext",
+           t."checkedintext",
+           t."confirmedtext",
+           t."lastupdatedtext",
+           t."weighbridgeticketname",
+           t."salesorderlineforeignassetcount",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."istransfer",
+           t."salesorderlineimport_invalidcount",
+           t."salesorderlineimport_validcount",
+           t."hasinvalidimport",
+           t."hasvalidimport",
+           t."collectionaddressid",
+           t."hassalesorderline",
+           t."hasnosalesorderlineimport",
+           t."hassalesorderlineimport",
+           t."hasnodisposal",
+           t."hasnorepatriation",
+           t."hasnotriagerefurbishment",
+           t."disposalreportsenttext",
+           t."repatriationreportsenttext",
+           t."triageconsignmentreportsenttext",
+           t."triageoriginatorreportsenttext",
+           t."hasmissingrepatriationnotification",
+           t."expectedpalletcount",
+           t."hasnoforeignassetsalesorderline",
+           t."hasnomissingsalesorderline",
+           t."ischargeable",
+           t."nonconformancenotes",
+           t."ordernotes",
+           t."hasalldeliverypalletcheckedin",
+           (SELECT count(*)::int FROM dbo."salesordertransferline" x WHERE x."salesorderid" = t."salesorderid"),
+           t."salesordertransferlineimport_invalidcount",
+           t."salesordertransferlineimport_validcount",
+           t."hasinvalidtransferimport",
+           t."hasnosalesordertransferlineimport",
+           t."hassalesordertransferlineimport",
+           t."hasvalidtransferimport",
+           t."hassalesordertransferline",
+           t."isopentransfer",
+           t."salesordertypeid",
+           (SELECT x."salesordertypename" FROM dbo."salesordertype" x WHERE x."salesordertypeid" = t."salesordertypeid"),
+           (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
+           t."isincoming",
+           t."isconsignmentclientowner",
+           t."isrepatriationtransfer",
+           t."isservicecontracttransfer",
+           t."repatriatedfromclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."repatriatedfromclientid"),
+           (SELECT count(*)::int FROM dbo."salesorderfile" x WHERE x."salesorderid" = t."salesorderid"),
+           t."isquarantinetransferadd",
+           t."isquarantinetransferremove",
+           (SELECT count(*)::int FROM dbo."salesorderassettype" x WHERE x."salesorderid" = t."salesorderid"),
+           t."isinvalidservicecontracttransfer",
+           t."hasconsignmentsummaryrecipient",
+           t."hasoriginatorsummaryrecipient",
+           t."salesorderloadid",
+           t."deliverypalletcount",
+           t."transportcost",
+           t."clientinvoicegroupid",
+           t."clientinvoicegrouptypeid",
+           t."isinvoicegroup",
+           t."isconfirmed",
+           t."isnotconfirmed",
+           t."isthn",
+           t."isthnandisincoming",
+           t."isnotincoming"
+    FROM dbo."salesorder" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderid"
+$$;
+
+-- Silos/SalesOrder
+CREATE FUNCTION dbo."usp_savesalesorder"("consignmentclientid" integer DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, INOUT "salesorderid" integer DEFAULT NULL, "isnonconforming" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "collectionaddressid" integer DEFAULT NULL, "expectedpalletcount" integer DEFAULT NULL, "ischargeable" boolean DEFAULT NULL, "nonconformancenotes" text DEFAULT NULL, "ordernotes" text DEFAULT NULL, "salesordertypeid" integer DEFAULT NULL, "repatriatedfromclientid" integer DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL, "transportcost" numeric DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."salesorder" AS t ("consignmentclientid", "originatorclientid", "isnonconforming", "locationid", "collectionaddressid", "expectedpalletcount", "ischargeable", "nonconformancenotes", "ordernotes", "salesordertypeid", "repatriatedfromclientid", "salesorderloadid", "transportcost", "clientinvoicegroupid", "clientinvoicegrouptypeid") VALUES ($1, $2, coalesce($4, false), $5, $6, $7, coalesce($8, false), $9, $10, $11, $12, $13, $14, $15, $16) RETURNING t."salesorderid" INTO "usp_savesalesorder"."salesorderid";
+    ELSE
+        UPDATE dbo."salesorder" AS t SET "consignmentclientid" = $1, "originatorclientid" = $2, "isnonconforming" = coalesce($4, false), "locationid" = $5, "collectionaddressid" = $6, "expectedpalletcount" = $7, "ischargeable" = coalesce($8, false), "nonconformancenotes" = $9, "ordernotes" = $10, "salesordertypeid" = $11, "repatriatedfromclientid" = $12, "salesorderloadid" = $13, "transportcost" = $14, "clientinvoicegroupid" = $15, "clientinvoicegrouptypeid" = $16 WHERE t."salesorderid" = $3;
+    END IF;
+END $$;
+
+-- Silos/SalesOrder_Add
+CREATE TYPE dbo."usp_getsalesorder_add_row" AS ("clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "collectionaddressid" integer, "consignmentclientid" integer, "consignmentclientname" text, "expectedpalletcount" integer, "ischargeable" boolean, "isincoming" boolean, "isinvoicegroup" boolean, "isnonconforming" boolean, "isrepatriationtransfer" boolean, "locationid" integer, "nonconformancenotes" text, "ordernotes" text, "originatorclientid" integer, "repatriatedfromclientid" integer, "salesorderid" integer, "salesorderloadid" integer, "salesordertypeid" integer, "salesordertypename" text, "transportcost" numeric);
+CREATE FUNCTION dbo."usp_getsalesorder_add"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_add_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoicegroupid",
+           t."clientinvoicegrouptypeid",
+           t."collectionaddressid",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."expectedpalletcount",
+           t."ischargeable",
+           t."isincoming",
+           t."isinvoicegroup",
+           t."isnonconforming",
+           t."isrepatriationtransfer",
+           t."locationid",
+           t."nonconformancenotes",
+           t."ordernotes",
+           t."originatorclientid",
+           t."repatriatedfromclientid",
+           t."salesorderid",
+           t."salesorderloadid",
+           t."salesordertypeid",
+           (SELECT x."salesordertypename" FROM dbo."salesordertype" x WHERE x."salesordertypeid" = t."salesordertypeid"),
+           t."transportcost"
+    FROM dbo."salesorder" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderid"
+$$;
+
+-- Silos/SalesOrder_CalcTotals
+CREATE FUNCTION dbo."usp_processsalesorder_calctotals"("salesorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "prevstockcagestocklocationid" integer DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorder" AS t SET "dispatchorderid" = coalesce($2, t."dispatchorderid"), "prevstockcagestocklocationid" = coalesce($3, t."prevstockcagestocklocationid"), "salesorderloadid" = coalesce($4, t."salesorderloadid") WHERE t."salesorderid" = $1;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_CalcTotals', "usp_processsalesorder_calctotals"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL') || ', ' || '@PrevStockCageStockLocationID=' || coalesce($3::text, 'NULL') || ', ' || '@SalesOrderLoadID=' || coalesce($4::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($5::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrder_Cancel
+CREATE FUNCTION dbo."usp_processsalesorder_cancel"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Cancel', "usp_processsalesorder_cancel"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrder_CheckIn
+CREATE FUNCTION dbo."usp_processsalesorder_checkin"("salesorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_CheckIn', "usp_processsalesorder_checkin"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrder_Confirm
+CREATE FUNCTION dbo."usp_processsalesorder_confirm"("salesorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Confirm', "usp_processsalesorder_confirm"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrder_ConsignmentRecipientList
+CREATE TYPE dbo."usp_getsalesorder_consignmentrecipientlist_row" AS ("displayname" text, "emailaddress" text, "iscc" boolean, "salesorderid" integer);
+CREATE FUNCTION dbo."usp_getsalesorder_consignmentrecipientlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_consignmentrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."displayname",
+           t."emailaddress",
+           t."iscc",
+           t."salesorderid"
+    FROM dbo."salesorder" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderid"
+$$;
+
+-- Silos/SalesOrder_Delivery
+CREATE FUNCTION dbo."usp_processsalesorder_delivery"(INOUT "salesorderid" integer DEFAULT NULL, "unloadedweight" numeric DEFAULT NULL, "weighbridgeticketno" integer DEFAULT NULL, "deliverypalletcount" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."salesorder" AS t ("unloadedweight", "weighbridgeticketno", "deliverypalletcount") VALUES ($2, $3, $4) RETURNING t."salesorderid" INTO "usp_processsalesorder_delivery"."salesorderid";
+    ELSE
+        UPDATE dbo."salesorder" AS t SET "unloadedweight" = coalesce($2, t."unloadedweight"), "weighbridgeticketno" = coalesce($3, t."weighbridgeticketno"), "deliverypalletcount" = coalesce($4, t."deliverypalletcount") WHERE t."salesorderid" = $1;
+    END IF;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Delivery', "usp_processsalesorder_delivery"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@UnloadedWeight=' || coalesce($2::text, 'NULL') || ', ' || '@WeighbridgeTicketNo=' || coalesce($3::text, 'NULL') || ', ' || '@DeliveryPalletCount=' || coalesce($4::text, 'NULL') || ', ' || '@Undo=' || coalesce($5::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrder_DisposalReportSent
+CREATE FUNCTION dbo."usp_processsalesorder_disposalreportsent"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_DisposalReportSent', "usp_processsalesorder_disposalreportsent"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrder_List
+CREATE TYPE dbo."usp_getsalesorder_list_row" AS ("canhavedelivery" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "deliverypalletcount" integer, "expectedpalletcount" integer, "filtersalesorderstatusid" integer, "ischargeable" boolean, "isnonconforming" boolean, "loadno" integer, "locationid" integer, "locationname" text, "orderdate" date, "originatorclientid" integer, "originatorclientname" text, "repatriatedfromclientname" text, "salesorderid" integer, "salesorderlinealloriginalassetcount" integer, "salesorderlinecheckedincount" integer, "salesorderloadid" integer, "salesorderno" integer, "salesorderstatusname" text, "salesordertypeid" integer, "salesordertypename" text, "scheduledcollectiondate" date, "shortordernotes" text, "trafficlightid" integer, "unloadedweight" numeric, "weighbridgeticketname" text);
+CREATE FUNCTION dbo."usp_getsalesorder_list"("deliveryfromdate" date DEFAULT NULL, "deliverytodate" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, "filtersalesorderstatusid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "ischargeable" boolean DEFAULT NULL, "salesordertypeid" integer DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."canhavedelivery",
+           t."clientinvoicegroupid",
+           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
+           t."clientinvoicegrouptypeid",
+           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
+           t."compositedeliverydate",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."deliverypalletcount",
+           t."expectedpalletcount",
+           t."filtersalesorderstatusid",
+           t."ischargeable",
+           t."isnonconforming",
+           t."loadno",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."orderdate",
+           t."originatorclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."repatriatedfromclientid"),
+           t."salesorderid",
+           t."salesorderlinealloriginalassetcount",
+           t."salesorderlinecheckedincount",
+           t."salesorderloadid",
+           t."salesorderno",
+           (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
+           t."salesordertypeid",
+           (SELECT x."salesordertypename" FROM dbo."salesordertype" x WHERE x."salesordertypeid" = t."salesordertypeid"),
+           t."scheduledcollectiondate",
+           t."shortordernotes",
+           t."trafficlightid",
+           t."unloadedweight",
+           t."weighbridgeticketname"
+    FROM dbo."salesorder" t
+    WHERE ($3 IS NULL OR t."consignmentclientid" = $3)
+      AND ($4 IS NULL OR t."originatorclientid" = $4)
+      AND ($6 IS NULL OR t."locationid" = $6)
+      AND (NOT coalesce($8, false) OR t."ischargeable")
+      AND ($9 IS NULL OR t."salesordertypeid" = $9)
+      AND ($10 IS NULL OR t."salesorderloadid" = $10)
+      AND ($11 IS NULL OR t."clientinvoicegroupid" = $11)
+      AND ($12 IS NULL OR t."clientinvoicegrouptypeid" = $12)
+    ORDER BY t."salesorderid"
+$$;
+
+-- Silos/SalesOrder_OriginatorRecipientList
+CREATE TYPE dbo."usp_getsalesorder_originatorrecipientlist_row" AS ("displayname" text, "emailaddress" text, "iscc" boolean, "salesorderid" integer);
+CREATE FUNCTION dbo."usp_getsalesorder_originatorrecipientlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_originatorrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."displayname",
+           t."emailaddress",
+           t."iscc",
+           t."salesorderid"
+    FROM dbo."salesorder" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderid"
+$$;
+
+-- Silos/SalesOrder_Overnight
+CREATE FUNCTION dbo."usp_processsalesorder_overnight"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Overnight', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrder_Refresh
+CREATE FUNCTION dbo."usp_processsalesorder_refresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Refresh', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrder_RepatriationReportSent
+CREATE FUNCTION dbo."usp_processsalesorder_repatriationreportsent"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_RepatriationReportSent', "usp_processsalesorder_repatriationreportsent"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrder_Report
+CREATE TYPE dbo."usp_getsalesorder_report_row" AS ("actualdeliverydatetime" timestamp, "consignmentclientname" text, "isnonconforming" boolean, "originatorclientname" text, "salesorderid" integer, "salesorderno" integer, "hasforeignasset" boolean, "salesorderlineforeignassetcount" integer, "hasmissingasset" boolean, "reportdate" date, "hasmultipledisposalassettype" boolean, "hasmultiplerepatriationassettype" boolean, "hasmultipletriagerefurbishmentassettype" boolean, "hasprocessedasset" boolean, "isconsignmentclientinstaller" boolean);
+CREATE FUNCTION dbo."usp_getsalesorder_report"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_report_row" LANGUAGE sql STABLE AS $$
+    SELECT t."actualdeliverydatetime",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isnonconforming",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."salesorderid",
+           t."salesorderno",
+           t."hasforeignasset",
+           t."salesorderlineforeignassetcount",
+           t."hasmissingasset",
+           t."reportdate",
+           t."hasmultipledisposalassettype",
+           t."hasmultiplerepatriationassettype",
+           t."hasmultipletriagerefurbishmentassettype",
+           t."hasprocessedasset",
+           t."isconsignmentclientinstaller"
+    FROM dbo."salesorder" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderid"
+$$;
+
+-- Silos/SalesOrder_SalesOrderLoadID
+CREATE FUNCTION dbo."usp_savesalesorder_salesorderloadid"(INOUT "salesorderid" integer DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."salesorder" AS t ("salesorderloadid") VALUES ($2) RETURNING t."salesorderid" INTO "usp_savesalesorder_salesorderloadid"."salesorderid";
+    ELSE
+        UPDATE dbo."salesorder" AS t SET "salesorderloadid" = $2 WHERE t."salesorderid" = $1;
+    END IF;
+END $$;
+
+-- Silos/SalesOrder_SalesOrderLoadList
+CREATE TYPE dbo."usp_getsalesorder_salesorderloadlist_row" AS ("salesorderloadid" integer, "salesorderid" integer, "salesorderno" integer, "salesorderstatusname" text, "locationname" text, "weighbridgeticketname" text, "unloadedweight" numeric, "scheduleddeliverydate" date, "scheduledcollectiondate" date, "actualdeliverydatetime" timestamp, "consignmentclientname" text, "expectedpalletcount" integer, "ischargeable" boolean, "originatorclientname" text, "isnotdelivered" boolean, "deliverypalletcount" integer, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getsalesorder_salesorderloadlist"("salesorderloadid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_salesorderloadlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."salesorderloadid",
+           t."salesorderid",
+           t."salesorderno",
+           (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."weighbridgeticketname",
+           t."unloadedweight",
+           t."scheduleddeliverydate",
+           t."scheduledcollectiondate",
+           t."actualdeliverydatetime",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."expectedpalletcount",
+           t."ischargeable",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."isnotdelivered",
+           t."deliverypalletcount",
+           t."trafficlightid"
+    FROM dbo."salesorder" t
+    WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
+    ORDER BY t."salesorderid"
+$$;
+
+-- Silos/SalesOrder_Search
+CREATE TYPE dbo."usp_getsalesorder_search_row" AS ("consignmentclientid" integer, "salesorderid" integer, "compositedeliverydate" date, "consignmentclientname" text, "originatorclientname" text, "salesorderno" integer, "salesorderstatusname" text, "salesorderfullname" text, "trafficlightid" integer, "weighbridgeticketname" text, "locationname" text, "isunconfirmed" boolean, "isincoming" boolean, "isseparate" boolean, "isnotfullyinvoiced" boolean);
+CREATE FUNCTION dbo."usp_getsalesorder_search"("dbsearchtext" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "isunconfirmed" boolean DEFAULT NULL, "isincoming" boolean DEFAULT NULL, "isseparate" boolean DEFAULT NULL, "isnotfullyinvoiced" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_search_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           t."salesorderid",
+           t."compositedeliverydate",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."salesorderno",
+           (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
+           t."salesorderfullname",
+           t."trafficlightid",
+           t."weighbridgeticketname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."isunconfirmed",
+           t."isincoming",
+           t."isseparate",
+           t."isnotfullyinvoiced"
+    FROM dbo."salesorder" t
+    WHERE ($2 IS NULL OR t."consignmentclientid" = $2)
+      AND ($3 IS NULL OR t."salesorderid" = $3)
+    ORDER BY t."salesorderid"
+$$;
+
+-- Silos/SalesOrder_TriageConsignmentReportSent
+CREATE FUNCTION dbo."usp_processsalesorder_triageconsignmentreportsent"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_TriageConsignmentReportSent', "usp_processsalesorder_triageconsignmentreportsent"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrder_TriageOriginatorReportSent
+CREATE FUNCTION dbo."usp_processsalesorder_triageoriginatorreportsent"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_TriageOriginatorReportSent', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderAssetType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderAssetType
+CREATE FUNCTION dbo."usp_processsalesorderassettype"("assettypeid" integer DEFAULT NULL, "salesorderassettypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderassettype" AS t SET "assettypeid" = coalesce($1, t."assettypeid"), "salesorderid" = coalesce($3, t."salesorderid"), "isselected" = coalesce($4, false) WHERE t."salesorderassettypeid" = $2;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderAssetType', "usp_processsalesorderassettype"."salesorderassettypeid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderAssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($3::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($4::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderAssetType_List
+CREATE TYPE dbo."usp_getsalesorderassettype_list_row" AS ("assettypeid" integer, "assettypename" text, "lastupdatedtext" text, "salesorderassettypeid" integer, "salesorderid" integer, "isselected" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderassettype_list"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderassettype_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."lastupdatedtext",
+           t."salesorderassettypeid",
+           t."salesorderid",
+           t."isselected"
+    FROM dbo."salesorderassettype" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderassettypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderFile
+CREATE TYPE dbo."usp_getsalesorderfile_row" AS ("filerefid" integer, "lastupdatedtext" text, "salesorderfileid" integer, "salesorderid" integer, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getsalesorderfile"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderfile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."filerefid",
+           t."lastupdatedtext",
+           t."salesorderfileid",
+           t."salesorderid",
+           t."filereffullname"
+    FROM dbo."salesorderfile" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderfileid"
+$$;
+
+-- Silos/SalesOrderFile
+CREATE FUNCTION dbo."usp_savesalesorderfile"("filerefid" integer DEFAULT NULL, INOUT "salesorderfileid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."salesorderfile" AS t ("filerefid", "salesorderid") VALUES ($1, $3) RETURNING t."salesorderfileid" INTO "usp_savesalesorderfile"."salesorderfileid";
+    ELSE
+        UPDATE dbo."salesorderfile" AS t SET "filerefid" = $1, "salesorderid" = $3 WHERE t."salesorderfileid" = $2;
+    END IF;
+END $$;
+
+-- Silos/SalesOrderFile
+CREATE FUNCTION dbo."usp_deletesalesorderfile"("salesorderfileid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."salesorderfile" t WHERE t."salesorderfileid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderLine
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderLine
+CREATE TYPE dbo."usp_getsalesorderline_row" AS ("assetserialno" text, "salesorderid" integer, "salesorderlineid" integer, "assetid" integer, "assetstatusname" text, "consignmentclientid" integer, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "originalassetmodelid" integer, "originalassettypeid" integer, "originalmanufacturerid" integer, "originalmanufactureyear" integer, "clientpalletref" text, "originalservicecontractid" integer, "suggestedownerclientid" integer, "assetmodelname" text, "assettypename" text, "consignmentclientname" text, "dispatchorderid" integer, "dispatchordernotext" text, "hascheckinphoto" boolean, "ownerclientname" text, "servicecontractfullname" text, "stockcagestocklocationid" integer, "trafficlightid" integer, "isassetdispatchorderavailabletoprocess" boolean, "isrepatriation" boolean, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "modelgroupname" text, "returnreasonname" text, "locationid" integer, "parentstocklocationfullname" text, "stocklocationfullname" text, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline"("salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."assetid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."consignmentclientid",
+           t."stockcagestocklocationname",
+           t."stocklayerstocklocationname",
+           t."originalassetmodelid",
+           t."originalassettypeid",
+           t."originalmanufacturerid",
+           t."originalmanufactureyear",
+           t."clientpalletref",
+           t."originalservicecontractid",
+           t."suggestedownerclientid",
+           t."assetmodelname",
+           t."assettypename",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."dispatchorderid",
+           t."dispatchordernotext",
+           t."hascheckinphoto",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."servicecontractfullname",
+           t."stockcagestocklocationid",
+           t."trafficlightid",
+           t."isassetdispatchorderavailabletoprocess",
+           t."isrepatriation",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."stocklayerstocklocationfullname",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."locationid",
+           t."parentstocklocationfullname",
+           t."stocklocationfullname",
+           t."isgasregulator"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine
+CREATE FUNCTION dbo."usp_savesalesorderline"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."salesorderline" DEFAULT VALUES;
+END $$;
+
+-- Silos/SalesOrderLine
+CREATE FUNCTION dbo."usp_deletesalesorderline"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    NULL;  -- nothing the tables hold matches its parameters
+END $$;
+
+-- Silos/SalesOrderLine_AdditionalAsset_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_additionalasset_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_additionalasset_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_additionalasset_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."isdisposal",
+           t."istriagerefurbishment",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."salesorderid" = $3)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ApproveAllForDestruction
+CREATE FUNCTION dbo."usp_processsalesorderline_approveallfordestruction"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "destructionapproveddate" date DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderline" AS t SET "assetmodelid" = coalesce($1, t."assetmodelid"), "assetserialno" = coalesce($2, t."assetserialno"), "assetstatusid" = coalesce($3, t."assetstatusid"), "assettypeid" = coalesce($4, t."assettypeid"), "consignmentclientid" = coalesce($5, t."consignmentclientid"), "filterassetmatchtypeid" = coalesce($6, t."filterassetmatchtypeid"), "locationid" = coalesce($7, t."locationid"), "manufacturerid" = coalesce($8, t."manufacturerid"), "salesorderid" = coalesce($9, t."salesorderid"), "stockcagestocklocationname" = coalesce($10, t."stockcagestocklocationname"), "servicecontractid" = coalesce($11, t."servicecontractid"), "destructionapproveddate" = coalesce($12, t."destructionapproveddate"), "handlingunitstocklocationname" = coalesce($14, t."handlingunitstocklocationname"), "criticalfailurecategoryid" = coalesce($15, t."criticalfailurecategoryid"), "compositeownerclientid" = coalesce($16, t."compositeownerclientid") WHERE t."salesorderlineid" = $13;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveAllForDestruction', "usp_processsalesorderline_approveallfordestruction"."salesorderlineid", '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetStatusID=' || coalesce($3::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($4::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($5::text, 'NULL') || ', ' || '@FilterAssetMatchTypeID=' || coalesce($6::text, 'NULL') || ', ' || '@LocationID=' || coalesce($7::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($8::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($9::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($10::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($11::text, 'NULL') || ', ' || '@DestructionApprovedDate=' || coalesce($12::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($13::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($14::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($15::text, 'NULL') || ', ' || '@CompositeOwnerClientID=' || coalesce($16::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ApproveAllForDispatch
+CREATE FUNCTION dbo."usp_processsalesorderline_approveallfordispatch"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveAllForDispatch', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@FailureCategoryID=' || coalesce($6::text, 'NULL') || ', ' || '@FilterAssetMatchTypeID=' || coalesce($7::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($8::text, 'NULL') || ', ' || '@IsInStorage=' || coalesce($9::text, 'NULL') || ', ' || '@IsNotInStorage=' || coalesce($10::text, 'NULL') || ', ' || '@LocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($12::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($13::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($14::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($15::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($16::text, 'NULL') || ', ' || '@IsRepatriation=' || coalesce($17::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($18::text, 'NULL') || ', ' || '@ReturnReasonID=' || coalesce($19::text, 'NULL') || ', ' || '@ModelGroupID=' || coalesce($20::text, 'NULL') || ', ' || '@WorkflowTypeID=' || coalesce($21::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($22::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ApproveDispatch
+CREATE FUNCTION dbo."usp_processsalesorderline_approvedispatch"("salesorderlineid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderline" AS t SET "dispatchorderid" = coalesce($2, t."dispatchorderid"), "undo" = coalesce($3, false) WHERE t."salesorderlineid" = $1;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveDispatch', "usp_processsalesorderline_approvedispatch"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL') || ', ' || '@Undo=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_AssetMatchTypeID
+CREATE TYPE dbo."usp_getsalesorderline_assetmatchtypeid_row" AS ("assetid" integer, "assetid_manufacturerserialno" text, "assetid_moduleserialno" text, "assetmatchtypeid" integer, "assetmatchtypename" text, "assetserialno" text, "assettypeid" integer, "badgeclientid" integer, "compositeassetmodelid" integer, "compositeassettypeid" integer, "compositemanufacturerid" integer, "compositemanufactureyear" integer, "labelclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "compositeconsignmentclientid" integer, "compositesalesorderid" integer, "suggestedownerclientid" integer, "duplicatetext" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_assetmatchtypeid"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "duplicatetext" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_assetmatchtypeid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetid_manufacturerserialno",
+           t."assetid_moduleserialno",
+           t."assetmatchtypeid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetserialno",
+           t."assettypeid",
+           t."badgeclientid",
+           t."compositeassetmodelid",
+           t."compositeassettypeid",
+           t."compositemanufacturerid",
+           t."compositemanufactureyear",
+           t."labelclientid",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."trafficlightid",
+           t."compositeconsignmentclientid",
+           t."compositesalesorderid",
+           t."suggestedownerclientid",
+           t."duplicatetext"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."badgeclientid" = $3)
+      AND ($4 IS NULL OR t."labelclientid" = $4)
+      AND ($5 IS NULL OR t."salesorderid" = $5)
+      AND ($6 IS NULL OR upper(t."duplicatetext") = upper($6))
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_AssetReportStatusID
+CREATE FUNCTION dbo."usp_processsalesorderline_assetreportstatusid"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_AssetReportStatusID', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderLine_AssetSerialNo
+CREATE FUNCTION dbo."usp_processsalesorderline_assetserialno"("assetid" integer DEFAULT NULL, "newassetserialno" text DEFAULT NULL, INOUT "salesorderlineid" integer DEFAULT NULL, "isignoreisinstock" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."salesorderline" AS t ("assetid") VALUES ($1) RETURNING t."salesorderlineid" INTO "usp_processsalesorderline_assetserialno"."salesorderlineid";
+    ELSE
+        UPDATE dbo."salesorderline" AS t SET "assetid" = coalesce($1, t."assetid") WHERE t."salesorderlineid" = $3;
+    END IF;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_AssetSerialNo', "usp_processsalesorderline_assetserialno"."salesorderlineid", '@AssetID=' || coalesce($1::text, 'NULL') || ', ' || '@NewAssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($3::text, 'NULL') || ', ' || '@IsIgnoreIsInStock=' || coalesce($4::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_AssetSerialNoList
+CREATE TYPE dbo."usp_getsalesorderline_assetserialnolist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "hasassetid" integer, "manufacturername" text, "manufactureyear" integer, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "ownerclientname" text, "salesorderid" integer, "salesorderno" integer, "salesorderlineid" integer, "originalservicecontractfullname" text, "servicecontractfullname" text, "checkedindate" date, "suggestedownerclientname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_assetserialnolist"("assetserialno" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_assetserialnolist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypename",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."hasassetid",
+           t."manufacturername",
+           t."manufactureyear",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."originalassetmodelid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."originalassettypeid"),
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."originalmanufacturerid"),
+           t."originalmanufactureyear",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderid",
+           t."salesorderno",
+           t."salesorderlineid",
+           t."originalservicecontractfullname",
+           t."servicecontractfullname",
+           t."checkedindate",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_AssetServiceItem
+CREATE TYPE dbo."usp_getsalesorderline_assetserviceitem_row" AS ("deliverypalletstocklocationid" integer, "isdispatchapproved" boolean, "isprocessinglocked" boolean, "isstocklocationrequiredafterprocessing" boolean, "istransferredordispatchordestructionapproved" boolean, "nextassetserviceitemid" integer, "salesorderid" integer, "salesorderlineid" integer, "salesorderlinetext" text, "stocklayerstocklocationid" integer, "deliverypalletstocklocationname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_assetserviceitem"("salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_assetserviceitem_row" LANGUAGE sql STABLE AS $$
+    SELECT t."deliverypalletstocklocationid",
+           t."isdispatchapproved",
+           t."isprocessinglocked",
+           t."isstocklocationrequiredafterprocessing",
+           t."istransferredordispatchordestructionapproved",
+           t."nextassetserviceitemid",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."salesorderlinetext",
+           t."stocklayerstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_AssetServiceItemCalcTotals
+CREATE FUNCTION dbo."usp_processsalesorderline_assetserviceitemcalctotals"("isovernight" boolean DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals', "usp_processsalesorderline_assetserviceitemcalctotals"."salesorderlineid", '@IsOvernight=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_AuditTrail
+CREATE TYPE dbo."usp_getsalesorderline_audittrail_row" AS ("auditname" text, "audittext" text, "salesorderlineid" integer, "assetserviceitemid" integer, "salesorderno" integer, "weighbridgeticketname" text, "assetid" integer, "clientid" integer, "filerefid" integer, "hasfilerefid" integer, "hasdestructioncertificateid" integer, "destructioncertificateid" integer, "hasdropdown" boolean, "shortnotes" text, "hasnotes" boolean, "hassalesorderlinefileid" integer, "salesorderlinefileid" integer, "dispatchorderid" integer, "hasdispatchorderid" integer, "hassalesorderid" integer, "salesorderid" integer, "hasservicecontractid" integer, "servicecontractid" integer, "hasreverserepairchildassetid" integer, "hasreverserepairparentassetid" integer, "reverserepairchildassetid" integer, "reverserepairparentassetid" integer, "hasrepatassetactionid" integer, "repatassetactionid" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_audittrail"("salesorderlineid" integer DEFAULT NULL, "assetid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_audittrail_row" LANGUAGE sql STABLE AS $$
+    SELECT t."auditname",
+           t."audittext",
+           t."salesorderlineid",
+           t."assetserviceitemid",
+           t."salesorderno",
+           t."weighbridgeticketname",
+           t."assetid",
+           t."clientid",
+           t."filerefid",
+           t."hasfilerefid",
+           t."hasdestructioncertificateid",
+           t."destructioncertificateid",
+           t."hasdropdown",
+           t."shortnotes",
+           t."hasnotes",
+           t."hassalesorderlinefileid",
+           t."salesorderlinefileid",
+           t."dispatchorderid",
+           t."hasdispatchorderid",
+           t."hassalesorderid",
+           t."salesorderid",
+           t."hasservicecontractid",
+           t."servicecontractid",
+           t."hasreverserepairchildassetid",
+           t."hasreverserepairparentassetid",
+           t."reverserepairchildassetid",
+           t."reverserepairparentassetid",
+           t."hasrepatassetactionid",
+           t."repatassetactionid"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
+      AND ($2 IS NULL OR t."assetid" = $2)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ByAssetID
+CREATE TYPE dbo."usp_getsalesorderline_byassetid_row" AS ("assetid" integer, "assetmatchtypename" text, "assetstatusname" text, "consignmentclientname" text, "salesorderid" integer, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text, "compositedeliverydate" date, "dispatchorderid" integer, "hasdispatchorderid" integer, "dispatchordernotext" text, "noofcaps" integer, "salesordertypename" text, "salesorderno" integer, "isinstock" boolean, "hastransferfromsalesorderid" integer, "islast" boolean, "assetinstanceid" integer, "returnreasonname" text, "trackingcode" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_byassetid"()
+RETURNS SETOF dbo."usp_getsalesorderline_byassetid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."salesorderid",
+           t."salesorderlineid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."trafficlightid",
+           t."weighbridgeticketname",
+           t."compositedeliverydate",
+           t."dispatchorderid",
+           t."hasdispatchorderid",
+           t."dispatchordernotext",
+           t."noofcaps",
+           t."salesordertypename",
+           t."salesorderno",
+           t."isinstock",
+           t."hastransferfromsalesorderid",
+           t."islast",
+           t."assetinstanceid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."trackingcode"
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ByDispatchLoadID
+CREATE TYPE dbo."usp_getsalesorderline_bydispatchloadid_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientname" text, "dispatchorderid" integer, "locationname" text, "modelgroupname" text, "ownerclientname" text, "salesorderlineid" integer, "trafficlightid" integer, "dispatchloadid" integer, "dispatchtoclientname" text, "dispatchtoclientid" integer, "stocklocationstocklocationname" text, "criticalfailurecategoryname" text, "dispatchlayerstocklocationfullname" text, "assetstatusname" text, "dispatchapprovedstatusname" text, "dispatchorderno" integer, "returnreasonname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_bydispatchloadid"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchloadid" integer DEFAULT NULL, "dispatchtoclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_bydispatchloadid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."dispatchorderid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderlineid",
+           t."trafficlightid",
+           t."dispatchloadid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
+           t."dispatchtoclientid",
+           t."stocklocationstocklocationname",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."dispatchlayerstocklocationfullname",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."dispatchapprovedstatusname" FROM dbo."dispatchapprovedstatus" x WHERE x."dispatchapprovedstatusid" = t."dispatchapprovedstatusid"),
+           t."dispatchorderno",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ByDispatchOrderID
+CREATE TYPE dbo."usp_getsalesorderline_bydispatchorderid_row" AS ("assettypeid" integer, "assettypename" text, "salesorderlineid" integer, "dispatchorderid" integer, "assetid" integer, "salesorderid" integer, "assetserialno" text, "trafficlightid" integer, "assetmodelname" text, "ownerclientname" text, "dispatchedtext" text, "dispatchapprovedstatusname" text, "consignmentclientname" text, "modelgroupname" text, "servicecontractname" text, "locationname" text, "assetmodelid" integer, "dispatchapprovedstatusid" integer, "criticalfailurecategoryname" text, "dispatchlayerstocklocationfullname" text, "stocklayerstocklocationfullname" text, "dispatchapproveddate" date, "dispatchapproveduserinitials" text, "handlingunitstocklocationname" text, "stocklocationstocklocationname" text, "returnreasonname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_bydispatchorderid"("assettypeid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "dispatchapprovedstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_bydispatchorderid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           t."assettypename",
+           t."salesorderlineid",
+           t."dispatchorderid",
+           t."assetid",
+           t."salesorderid",
+           t."assetserialno",
+           t."trafficlightid",
+           t."assetmodelname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."dispatchedtext",
+           (SELECT x."dispatchapprovedstatusname" FROM dbo."dispatchapprovedstatus" x WHERE x."dispatchapprovedstatusid" = t."dispatchapprovedstatusid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."assetmodelid",
+           t."dispatchapprovedstatusid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."dispatchlayerstocklocationfullname",
+           t."stocklayerstocklocationfullname",
+           t."dispatchapproveddate",
+           t."dispatchapproveduserinitials",
+           t."handlingunitstocklocationname",
+           t."stocklocationstocklocationname",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+      AND ($2 IS NULL OR t."dispatchorderid" = $2)
+      AND ($3 IS NULL OR t."assetmodelid" = $3)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_CalcSuggestedServiceContractID
+CREATE FUNCTION dbo."usp_processsalesorderline_calcsuggestedservicecontractid"("clientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CalcSuggestedServiceContractID', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_CalcTotals
+CREATE FUNCTION dbo."usp_processsalesorderline_calctotals"("salesorderlineid" integer DEFAULT NULL, "isovernight" boolean DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "assetid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderline" AS t SET "dispatchorderid" = coalesce($3, t."dispatchorderid"), "assetid" = coalesce($4, t."assetid"), "salesorderid" = coalesce($6, t."salesorderid") WHERE t."salesorderlineid" = $1;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CalcTotals', "usp_processsalesorderline_calctotals"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@IsOvernight=' || coalesce($2::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($3::text, 'NULL') || ', ' || '@AssetID=' || coalesce($4::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($5::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($6::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_CheckInChangeList
+CREATE TYPE dbo."usp_getsalesorderline_checkinchangelist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "manufacturername" text, "manufactureyear" integer, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "salesorderlineid" integer, "servicecontractname" text, "salesorderid" integer, "assetstatusname" text, "consignmentclientid" integer, "consignmentclientname" text, "salesorderno" integer, "assetid" integer, "originalservicecontractname" text, "checkedindate" date, "isservicecontractdiff" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_checkinchangelist"("salesorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "isservicecontractdiff" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_checkinchangelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           t."assettypename",
+           t."manufacturername",
+           t."manufactureyear",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."originalassetmodelid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."originalassettypeid"),
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."originalmanufacturerid"),
+           t."originalmanufactureyear",
+           t."salesorderlineid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."salesorderid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."salesorderno",
+           t."assetid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."originalservicecontractid"),
+           t."checkedindate",
+           t."isservicecontractdiff"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+      AND ($2 IS NULL OR t."consignmentclientid" = $2)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_CheckInDuplicate
+CREATE FUNCTION dbo."usp_processsalesorderline_checkinduplicate"("assetmodelname" text DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypename" text DEFAULT NULL, "badgeclientname" text DEFAULT NULL, "duplicatetext" text DEFAULT NULL, "labelclientname" text DEFAULT NULL, "manufacturername" text DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "salesorderno" integer DEFAULT NULL, "checkedindatetime" timestamp DEFAULT NULL, "noofcaps" integer DEFAULT NULL, "assetid" integer DEFAULT NULL, "manufacturerserialno" text DEFAULT NULL, "moduleserialno" text DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CheckInDuplicate', NULL, '@AssetModelName=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeName=' || coalesce($3::text, 'NULL') || ', ' || '@BadgeClientName=' || coalesce($4::text, 'NULL') || ', ' || '@DuplicateText=' || coalesce($5::text, 'NULL') || ', ' || '@LabelClientName=' || coalesce($6::text, 'NULL') || ', ' || '@ManufacturerName=' || coalesce($7::text, 'NULL') || ', ' || '@ManufactureYear=' || coalesce($8::text, 'NULL') || ', ' || '@SalesOrderNo=' || coalesce($9::text, 'NULL') || ', ' || '@CheckedInDateTime=' || coalesce($10::text, 'NULL') || ', ' || '@NoOfCaps=' || coalesce($11::text, 'NULL') || ', ' || '@AssetID=' || coalesce($12::text, 'NULL') || ', ' || '@ManufacturerSerialNo=' || coalesce($13::text, 'NULL') || ', ' || '@ModuleSerialNo=' || coalesce($14::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_CheckInEditor
+CREATE TYPE dbo."usp_getsalesorderline_checkineditor_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assettypeid" integer, "badgeclientid" integer, "consignmentclientid" integer, "deliverypalletlocationid" integer, "deliverypalletstocklocationid" integer, "deliverypalletstocklocationname" text, "ischeckinphotoreq" boolean, "labelclientid" integer, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "noofcaps" integer, "salesorderid" integer, "salesorderlineid" integer, "servicecontractid" integer, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "assetmatchtypename" text, "isautodestructionapprovedoncheckin" boolean, "istriagerefurbishment" boolean, "assetmatchtypeid" integer, "servicecontractfullname" text, "isassetmodelreq" boolean, "isbadgeclientreq" boolean, "islabelclientreq" boolean, "ismanufacturerserialnoreq" boolean, "ismoduleserialnoreq" boolean, "ismanufacturerreq" boolean, "ismanufactureyearreq" boolean, "isnoofcapsreq" boolean, "assetmatchtypetrafficlightid" integer, "isrepatriation" boolean, "modelgroupname" text, "compositeownerclientid" integer, "compositeownerclientname" text, "suggestedownerclientid" integer, "returnreasonid" integer, "cleanatcheckinynanswerid" integer, "isreverserepair" boolean, "repairatcheckinynanswerid" integer, "reverserepairynanswerid" integer, "reverserepairparentassetinstanceid" integer, "assetinstanceid" integer, "consignmentclientname" text, "iscleanatcheckinreq" boolean, "isrepairatcheckinreq" boolean, "returnreasonname" text, "workreqatcheckinynanswerid_isyes" text, "duplicatetext" text, "issimrecoveryatdestruction" boolean, "simimeino" text, "simrecoveredynanswerid" integer, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_checkineditor"("salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_checkineditor_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           t."assetserialno",
+           t."assettypeid",
+           t."badgeclientid",
+           t."consignmentclientid",
+           t."deliverypalletlocationid",
+           t."deliverypalletstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
+           t."ischeckinphotoreq",
+           t."labelclientid",
+           t."manufacturerid",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           t."noofcaps",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."servicecontractid",
+           t."stockcagestocklocationname",
+           t."stocklayerstocklocationname",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."isautodestructionapprovedoncheckin",
+           t."istriagerefurbishment",
+           t."assetmatchtypeid",
+           t."servicecontractfullname",
+           t."isassetmodelreq",
+           t."isbadgeclientreq",
+           t."islabelclientreq",
+           t."ismanufacturerserialnoreq",
+           t."ismoduleserialnoreq",
+           t."ismanufacturerreq",
+           t."ismanufactureyearreq",
+           t."isnoofcapsreq",
+           t."assetmatchtypetrafficlightid",
+           t."isrepatriation",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."suggestedownerclientid",
+           t."returnreasonid",
+           t."cleanatcheckinynanswerid",
+           t."isreverserepair",
+           t."repairatcheckinynanswerid",
+           t."reverserepairynanswerid",
+           t."reverserepairparentassetinstanceid",
+           t."assetinstanceid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."iscleanatcheckinreq",
+           t."isrepairatcheckinreq",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."workreqatcheckinynanswerid_isyes",
+           t."duplicatetext",
+           t."issimrecoveryatdestruction",
+           t."simimeino",
+           t."simrecoveredynanswerid",
+           t."isgasregulator"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_CheckInPhoto
+CREATE FUNCTION dbo."usp_processsalesorderline_checkinphoto"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CheckInPhoto', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderLine_CheckedInList
+CREATE TYPE dbo."usp_getsalesorderline_checkedinlist_row" AS ("assetmatchtypename" text, "assetserialno" text, "assettypename" text, "salesorderid" integer, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "assetmodelname" text, "assetstatusname" text, "servicetypename" text, "stocklocationfullname" text, "iscurrentuser" boolean, "isrecent" boolean, "deliverypalletstocklocationname" text, "canbeprocessed" boolean, "isallinstock" boolean, "modelgroupname" text, "compositeownerclientname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_checkedinlist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL, "deliverypalletstocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_checkedinlist_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetserialno",
+           t."assettypename",
+           t."salesorderid",
+           t."salesorderlineid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."trafficlightid",
+           t."assetmodelname",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           t."stocklocationfullname",
+           t."iscurrentuser",
+           t."isrecent",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
+           t."canbeprocessed",
+           t."isallinstock",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_CheckedInRefresh
+CREATE FUNCTION dbo."usp_processsalesorderline_checkedinrefresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CheckedInRefresh', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderLine_CheckedInWebList
+CREATE TYPE dbo."usp_getsalesorderline_checkedinweblist_row" AS ("assetserialno" text, "deliverypalletstocklocationname" text, "salesorderlineid" integer, "trafficlightid" integer, "webuid" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_checkedinweblist"("deliverypalletstocklocationname" text DEFAULT NULL, "webuid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_checkedinweblist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
+           t."salesorderlineid",
+           t."trafficlightid",
+           t."webuid"
+    FROM dbo."salesorderline" t
+    WHERE ($2 IS NULL OR t."webuid" = $2)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ClearConveyor
+CREATE FUNCTION dbo."usp_processsalesorderline_clearconveyor"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearConveyor', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderLine_ClearLastForeignAssetDecisionByUID
+CREATE FUNCTION dbo."usp_processsalesorderline_clearlastforeignassetdecisionbyuid"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearLastForeignAssetDecisionByUID', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderLine_ClearLastRepatAssetDecisionByUID
+CREATE FUNCTION dbo."usp_processsalesorderline_clearlastrepatassetdecisionbyuid"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearLastRepatAssetDecisionByUID', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderLine_Commit
+CREATE FUNCTION dbo."usp_processsalesorderline_commit"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_Commit', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ConveyorList
+CREATE TYPE dbo."usp_getsalesorderline_conveyorlist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "servicecontractname" text, "trafficlightid" integer, "salesorderlineid" integer, "deliverypalletstocklocationname" text, "checkedindatetime" timestamp, "assetid" integer, "conveyorstocklocationname" text, "modelgroupname" text, "compositeownerclientname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_conveyorlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_conveyorlist_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           t."compositedeliverydate",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."labelclientname",
+           t."manufacturerid",
+           t."manufacturername",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."trafficlightid",
+           t."salesorderlineid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
+           t."checkedindatetime",
+           t."assetid",
+           t."conveyorstocklocationname",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assettypeid" = $3)
+      AND ($4 IS NULL OR t."manufacturerid" = $4)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_DeleteIncorrectCheckIn
+CREATE FUNCTION dbo."usp_processsalesorderline_deleteincorrectcheckin"("assetserialno" text DEFAULT NULL, "isdeleteasset" boolean DEFAULT NULL, "isdeleteprocessedassetserviceitem" boolean DEFAULT NULL, "salesorderno" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DeleteIncorrectCheckIn', NULL, '@AssetSerialNo=' || coalesce($1::text, 'NULL') || ', ' || '@IsDeleteAsset=' || coalesce($2::text, 'NULL') || ', ' || '@IsDeleteProcessedAssetServiceItem=' || coalesce($3::text, 'NULL') || ', ' || '@SalesOrderNo=' || coalesce($4::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_Destroy
+CREATE FUNCTION dbo."usp_processsalesorderline_destroy"("salesorderlineid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "isignoredestructionlocked" boolean DEFAULT NULL, "simimeino" text DEFAULT NULL, "simrecoveredynanswerid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderline" AS t SET "undo" = coalesce($2, false), "stockcagestocklocationname" = coalesce($3, t."stockcagestocklocationname"), "simimeino" = coalesce($5, t."simimeino"), "simrecoveredynanswerid" = coalesce($6, t."simrecoveredynanswerid") WHERE t."salesorderlineid" = $1;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_Destroy', "usp_processsalesorderline_destroy"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@IsIgnoreDestructionLocked=' || coalesce($4::text, 'NULL') || ', ' || '@SIMIMEINo=' || coalesce($5::text, 'NULL') || ', ' || '@SIMRecoveredYNAnswerID=' || coalesce($6::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_DestroyAll
+CREATE FUNCTION dbo."usp_processsalesorderline_destroyall"("destroyeddate" date DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "ismarkasinactive" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DestroyAll', NULL, '@DestroyedDate=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@IsMarkAsInactive=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_Destroyed_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_destroyed_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_destroyed_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_destroyed_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_DestructionApprovalList
+CREATE TYPE dbo."usp_getsalesorderline_destructionapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "weighbridgeticketname" text, "assetmodelname" text, "manufacturername" text, "manufacturerid" integer, "locationid" integer, "badgeclientname" text, "labelclientname" text, "filterassetmatchtypeid" integer, "assetmatchtypename" text, "isinstorage" boolean, "stockcagestocklocationname" text, "servicecontractfullname" text, "servicecontractid" integer, "checkedindate" date, "destructionapproveddate" date, "handlingunitstocklocationname" text, "originatorclientid" integer, "originatorclientname" text, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "compositeownerclientid" integer, "compositeownerclientname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_destructionapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "destructionapproveddate" date DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_destructionapprovallist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           t."assetserialno",
+           t."assetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isselected",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."trafficlightid",
+           t."weighbridgeticketname",
+           t."assetmodelname",
+           t."manufacturername",
+           t."manufacturerid",
+           t."locationid",
+           t."badgeclientname",
+           t."labelclientname",
+           t."filterassetmatchtypeid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."isinstorage",
+           t."stockcagestocklocationname",
+           t."servicecontractfullname",
+           t."servicecontractid",
+           t."checkedindate",
+           t."destructionapproveddate",
+           t."handlingunitstocklocationname",
+           t."originatorclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."criticalfailurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."stocklayerstocklocationfullname",
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assetstatusid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($6 IS NULL OR t."salesorderid" = $6)
+      AND ($7 IS NULL OR t."manufacturerid" = $7)
+      AND ($8 IS NULL OR t."locationid" = $8)
+      AND ($9 IS NULL OR t."filterassetmatchtypeid" = $9)
+      AND ($10 IS NULL OR upper(t."stockcagestocklocationname") = upper($10))
+      AND ($11 IS NULL OR t."servicecontractid" = $11)
+      AND ($12 IS NULL OR t."destructionapproveddate" = $12)
+      AND ($13 IS NULL OR upper(t."handlingunitstocklocationname") = upper($13))
+      AND ($15 IS NULL OR t."criticalfailurecategoryid" = $15)
+      AND ($16 IS NULL OR t."compositeownerclientid" = $16)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_DestructionApproved_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_destructionapproved_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_destructionapproved_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_destructionapproved_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."isdisposal",
+           t."istriagerefurbishment",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."salesorderid" = $3)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_DestructionList
+CREATE TYPE dbo."usp_getsalesorderline_destructionlist_row" AS ("assetid" integer, "assetserialno" text, "assettypename" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "ownerclientname" text, "assetstatusname" text, "assetmodelname" text, "manufacturername" text, "badgeclientname" text, "labelclientname" text, "weighbridgeticketname" text, "assetmatchtypename" text, "consignmentclientname" text, "destructionapproveddate" date, "servicecontractfullname" text, "destroyeddate" date, "handlingunitstocklocationname" text, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "isdestructionapproved" boolean, "stocklocationname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_destructionlist"("destroyeddate" date DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_destructionlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetserialno",
+           t."assettypename",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."trafficlightid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assetmodelname",
+           t."manufacturername",
+           t."badgeclientname",
+           t."labelclientname",
+           t."weighbridgeticketname",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."destructionapproveddate",
+           t."servicecontractfullname",
+           t."destroyeddate",
+           t."handlingunitstocklocationname",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."stocklayerstocklocationfullname",
+           t."isdestructionapproved",
+           t."stocklocationname"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."destroyeddate" = $1)
+      AND ($2 IS NULL OR upper(t."stocklocationname") = upper($2))
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_DispatchApprovalList
+CREATE TYPE dbo."usp_getsalesorderline_dispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "isselected" boolean, "ownerclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "weighbridgeticketname" text, "assetmodelname" text, "manufacturername" text, "manufacturerid" integer, "locationid" integer, "isallcriticalfail" boolean, "badgeclientname" text, "labelclientname" text, "filterassetmatchtypeid" integer, "assetmatchtypename" text, "isinstorage" boolean, "isnotinstorage" boolean, "failurecategoryid" integer, "failurecategoryname" text, "filterassetstatusid" integer, "locationname" text, "dispatchorderid" integer, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "isrepatriation" boolean, "consignmentclientname" text, "stocklocationfullname" text, "stocklocationname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "modelgroupname" text, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer, "servicecontractname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_dispatchapprovallist"()
+RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           t."isselected",
+           t."ownerclientid",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."trafficlightid",
+           t."weighbridgeticketname",
+           t."assetmodelname",
+           t."manufacturername",
+           t."manufacturerid",
+           t."locationid",
+           t."isallcriticalfail",
+           t."badgeclientname",
+           t."labelclientname",
+           t."filterassetmatchtypeid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."isinstorage",
+           t."isnotinstorage",
+           t."failurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."failurecategoryid"),
+           t."filterassetstatusid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."dispatchorderid",
+           t."handlingunitstocklocationname",
+           t."repatassetdecisionid",
+           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."repatassetdecisionid"),
+           t."isrepatriation",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."stocklocationfullname",
+           t."stocklocationname",
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."modelgroupid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."workflowtypeid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_DispatchApproved_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_dispatchapproved_reportlist_row" AS ("salesorderid" integer, "assettypename" text, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_dispatchapproved_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_dispatchapproved_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."salesorderid",
+           t."assettypename",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_DispatchLayerStockLocationID
+CREATE FUNCTION dbo."usp_processsalesorderline_dispatchlayerstocklocationid"("dispatchlayerstocklocationname" text DEFAULT NULL, "dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, INOUT "stocklocationstatusid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL, "screenconveyormodeid" integer DEFAULT NULL, "screenstockcagestocklocationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderline" AS t SET "dispatchlayerstocklocationname" = coalesce($1, t."dispatchlayerstocklocationname"), "dispatchpalletstocklocationname" = coalesce($2, t."dispatchpalletstocklocationname"), "locationid" = coalesce($3, t."locationid"), "dispatchorderid" = coalesce($5, t."dispatchorderid"), "stocklocationstatusid" = coalesce($6, t."stocklocationstatusid"), "webuid" = coalesce($7, t."webuid"), "screenconveyormodeid" = coalesce($8, t."screenconveyormodeid"), "screenstockcagestocklocationid" = coalesce($9, t."screenstockcagestocklocationid") WHERE t."salesorderlineid" = $4;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DispatchLayerStockLocationID', "usp_processsalesorderline_dispatchlayerstocklocationid"."salesorderlineid", '@DispatchLayerStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@StockLocationStatusID=' || coalesce($6::text, 'NULL') || ', ' || '@WebUID=' || coalesce($7::text, 'NULL') || ', ' || '@ScreenConveyorModeID=' || coalesce($8::text, 'NULL') || ', ' || '@ScreenStockCageStockLocationID=' || coalesce($9::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_DispatchPalletStockLocationID
+CREATE FUNCTION dbo."usp_processsalesorderline_dispatchpalletstocklocationid"("dispatchorderid" integer DEFAULT NULL, "dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DispatchPalletStockLocationID', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@StockCageStockLocationID=' || coalesce($4::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_Dispatched_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_dispatched_reportlist_row" AS ("salesorderid" integer, "assettypename" text, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_dispatched_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_dispatched_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."salesorderid",
+           t."assettypename",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ExpectedAsset_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_expectedasset_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_expectedasset_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_expectedasset_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."isdisposal",
+           t."istriagerefurbishment",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."salesorderid" = $3)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_FailedInWarranty_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_failedinwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_failedinwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_failedinwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_FailedNonWarranty_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_failednonwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_failednonwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_failednonwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_FailedOutWarranty_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_failedoutwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_failedoutwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_failedoutwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_FailedUnknownWarranty_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_failedunknownwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_failedunknownwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_failedunknownwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetActionText
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetactiontext_row" AS ("foreignassetactiontextid" integer, "assettypeid" integer, "filterassetmodelid" integer, "foreignassetactionfulltext" text, "clientid" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetactiontext"("assettypeid" integer DEFAULT NULL, "filterassetmodelid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetactiontext_row" LANGUAGE sql STABLE AS $$
+    SELECT t."foreignassetactiontextid",
+           t."assettypeid",
+           t."filterassetmodelid",
+           t."foreignassetactionfulltext",
+           t."clientid"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+      AND ($3 IS NULL OR t."clientid" = $3)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetConfirmedList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "labelclientname" text, "locationid" integer, "manufacturername" text, "originatorclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "manufactureyear" integer, "salesorderno" integer, "foreignassetstatusid" integer, "foreignassetstatusname" text, "destructionapproveddatetime" timestamp, "dispatchapproveddatetime" timestamp, "foreignassetoriginatorclientemailsentdatetime" timestamp, "moduleserialno" text, "manufacturerserialno" text, "originatorclientname" text, "locationname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetconfirmedlist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           t."compositedeliverydate",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."labelclientname",
+           t."locationid",
+           t."manufacturername",
+           t."originatorclientid",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."trafficlightid",
+           t."manufactureyear",
+           t."salesorderno",
+           t."foreignassetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
+           t."destructionapproveddatetime",
+           t."dispatchapproveddatetime",
+           t."foreignassetoriginatorclientemailsentdatetime",
+           t."moduleserialno",
+           t."manufacturerserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."consignmentclientid" = $3)
+      AND ($4 IS NULL OR t."locationid" = $4)
+      AND ($6 IS NULL OR t."salesorderid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetConfirmedSummaryList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" AS ("foreignassetconfirmedcount" integer, "originatorclientid" integer, "originatorclientname" text, "originatoremailnotsentcount" integer, "originatoremailsentcount" integer, "hasoriginatoremailnotsent" boolean, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "hasoriginatoremailsent" boolean, "originatordaysexpiredcount" integer, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist"("originatorclientid" integer DEFAULT NULL, "hasoriginatoremailnotsent" boolean DEFAULT NULL, "hasactiveforeignassetrecipient" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."foreignassetconfirmedcount",
+           t."originatorclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."originatoremailnotsentcount",
+           t."originatoremailsentcount",
+           t."hasoriginatoremailnotsent",
+           t."approvedfordestructioncount",
+           t."approvedfordispatchcount",
+           t."hasoriginatoremailsent",
+           t."originatordaysexpiredcount",
+           t."hasnoactiveforeignassetrecipient",
+           t."hasactiveforeignassetrecipient"
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetConsignmentClientEmailSent
+CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetconsignmentclientemailsent"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetConsignmentClientEmailSent', "usp_processsalesorderline_foreignassetconsignmentclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ForeignAssetDecision
+CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetdecision"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "foreignassetactiontextid" integer DEFAULT NULL, "foreignassetdecisionid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "suggestedownerclientid" integer DEFAULT NULL, "compositebadgelabelclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderline" AS t SET "assetmodelid" = coalesce($1, t."assetmodelid"), "assettypeid" = coalesce($2, t."assettypeid"), "consignmentclientid" = coalesce($3, t."consignmentclientid"), "foreignassetactiontextid" = coalesce($4, t."foreignassetactiontextid"), "foreignassetdecisionid" = coalesce($5, t."foreignassetdecisionid"), "servicecontractid" = coalesce($7, t."servicecontractid"), "suggestedownerclientid" = coalesce($8, t."suggestedownerclientid"), "compositebadgelabelclientid" = coalesce($9, t."compositebadgelabelclientid") WHERE t."salesorderlineid" = $6;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetDecision', "usp_processsalesorderline_foreignassetdecision"."salesorderlineid", '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($3::text, 'NULL') || ', ' || '@ForeignAssetActionTextID=' || coalesce($4::text, 'NULL') || ', ' || '@ForeignAssetDecisionID=' || coalesce($5::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($6::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($7::text, 'NULL') || ', ' || '@SuggestedOwnerClientID=' || coalesce($8::text, 'NULL') || ', ' || '@CompositeBadgeLabelClientID=' || coalesce($9::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ForeignAssetDecisionInProgressList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetdecisioninprogresslist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "foreignassetactiontext" text, "foreignassetactiontextid" integer, "isselected" boolean, "labelclientname" text, "manufacturername" text, "salesorderlineid" integer, "servicecontractid" integer, "shortforeignassetactiontext" text, "suggestedservicecontractid" integer, "compositebadgelabelclientid" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetdecisioninprogresslist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "foreignassetactiontextid" integer DEFAULT NULL, "compositebadgelabelclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdecisioninprogresslist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           t."consignmentclientid",
+           t."foreignassetactiontext",
+           t."foreignassetactiontextid",
+           t."isselected",
+           t."labelclientname",
+           t."manufacturername",
+           t."salesorderlineid",
+           t."servicecontractid",
+           t."shortforeignassetactiontext",
+           t."suggestedservicecontractid",
+           t."compositebadgelabelclientid"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."consignmentclientid" = $3)
+      AND ($4 IS NULL OR t."foreignassetactiontextid" = $4)
+      AND ($5 IS NULL OR t."compositebadgelabelclientid" = $5)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetDecisionReviewList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetdecisionreviewlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "decisiontext" text, "foreignassetactiontext" text, "foreignassetdecisionbyuid" integer, "foreignassetdecisiondate" date, "foreignassetdecisionid" integer, "foreignassetdecisionname" text, "islastforeignassetdecision" boolean, "locationid" integer, "salesorderlineid" integer, "servicecontractid" integer, "servicecontractname" text, "suggestedownerclientname" text, "trafficlightid" integer, "locationname" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetdecisionreviewlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "foreignassetdecisionbyuid" integer DEFAULT NULL, "foreignassetdecisiondate" date DEFAULT NULL, "foreignassetdecisionid" integer DEFAULT NULL, "islastforeignassetdecision" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdecisionreviewlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."decisiontext",
+           t."foreignassetactiontext",
+           t."foreignassetdecisionbyuid",
+           t."foreignassetdecisiondate",
+           t."foreignassetdecisionid",
+           (SELECT x."foreignassetdecisionname" FROM dbo."foreignassetdecision" x WHERE x."foreignassetdecisionid" = t."foreignassetdecisionid"),
+           t."islastforeignassetdecision",
+           t."locationid",
+           t."salesorderlineid",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid"),
+           t."trafficlightid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."badgeclientname",
+           t."labelclientname",
+           t."manufacturername"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assetstatusid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($8 IS NULL OR t."foreignassetdecisionid" = $8)
+      AND ($10 IS NULL OR t."locationid" = $10)
+      AND ($11 IS NULL OR t."servicecontractid" = $11)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetDispatchDestructionList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist_row" AS ("approvedfordispatchcount" integer, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "originatorclientid" integer, "originatorclientname" text, "originatoremailsentcount" integer, "hasdropdown" boolean, "originatordaysexpiredcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist"("originatorclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."approvedfordispatchcount",
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."originatorclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."originatoremailsentcount",
+           t."hasdropdown",
+           t."originatordaysexpiredcount"
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetOriginatorClientEmailSent
+CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetoriginatorclientemailsent"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetOriginatorClientEmailSent', "usp_processsalesorderline_foreignassetoriginatorclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ForeignAssetPendingList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendinglist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "foreignassetconsignmentclientemailsentdatetime" timestamp, "foreignassetstatusname" text, "labelclientname" text, "locationname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "salesorderlineid" integer, "salesorderno" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendinglist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendinglist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           t."assettypename",
+           t."badgeclientname",
+           t."compositedeliverydate",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."foreignassetconsignmentclientemailsentdatetime",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
+           t."labelclientname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."manufacturername",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."salesorderlineid",
+           t."salesorderno"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."consignmentclientid" = $3)
+      AND ($4 IS NULL OR t."locationid" = $4)
+      AND ($5 IS NULL OR t."salesorderid" = $5)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetPendingSummaryList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "foreignassetpendingcount" integer, "consignmentdecisioninprogresscount" integer, "consignmentemailnotsentcount" integer, "consignmentemailsentcount" integer, "consignmentimportinprogresscount" integer, "hasconsignmentdecisioninprogress" boolean, "hasconsignmentemailnotsent" boolean, "hasconsignmentimportinprogress" boolean, "isimportable" boolean, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendingsummarylist"("consignmentclientid" integer DEFAULT NULL, "hasconsignmentemailnotsent" boolean DEFAULT NULL, "hasactiveforeignassetrecipient" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."foreignassetpendingcount",
+           t."consignmentdecisioninprogresscount",
+           t."consignmentemailnotsentcount",
+           t."consignmentemailsentcount",
+           t."consignmentimportinprogresscount",
+           t."hasconsignmentdecisioninprogress",
+           t."hasconsignmentemailnotsent",
+           t."hasconsignmentimportinprogress",
+           t."isimportable",
+           t."hasnoactiveforeignassetrecipient",
+           t."hasactiveforeignassetrecipient"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_InvalidImport
+CREATE TYPE dbo."usp_getsalesorderline_invalidimport_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "importorderlineid" integer, "manufacturername" text, "manufactureyear" integer, "rowno" integer, "salesorderid" integer, "errormessage" text, "servicecontractname" text, "shorterrormessage" text, "clientpalletref" text, "suggestedownerclientname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_invalidimport"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           t."assettypename",
+           t."importorderlineid",
+           t."manufacturername",
+           t."manufactureyear",
+           t."rowno",
+           t."salesorderid",
+           t."errormessage",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."shorterrormessage",
+           t."clientpalletref",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_InvalidServiceContractList
+CREATE TYPE dbo."usp_getsalesorderline_invalidservicecontractlist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "hasinvalidservicecontractsalesorder" boolean, "hasnoinvalidservicecontractsalesorder" boolean, "invalidservicecontractcount" integer, "invalidservicecontractpendingtransfercount" integer, "invalidservicecontractsalesorderid" integer, "invalidservicecontractsalesorderno" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_invalidservicecontractlist"("consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_invalidservicecontractlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."hasinvalidservicecontractsalesorder",
+           t."hasnoinvalidservicecontractsalesorder",
+           t."invalidservicecontractcount",
+           t."invalidservicecontractpendingtransfercount",
+           t."invalidservicecontractsalesorderid",
+           t."invalidservicecontractsalesorderno"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_IsCheckedInServiceContractReq
+CREATE TYPE dbo."usp_getsalesorderline_ischeckedinservicecontractreq_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientid" integer, "badgeclientname" text, "checkedindate" date, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "labelclientid" integer, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "manufactureyear" integer, "manufactureyearfrom" integer, "manufactureyearto" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "stocklayerstocklocationfullname" text, "returnreasonid" integer, "returnreasonname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_ischeckedinservicecontractreq"("checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "manufactureyearfrom" integer DEFAULT NULL, "manufactureyearto" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "returnreasonid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_ischeckedinservicecontractreq_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientid",
+           t."badgeclientname",
+           t."checkedindate",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isselected",
+           t."labelclientid",
+           t."labelclientname",
+           t."locationid",
+           t."manufacturerid",
+           t."manufacturername",
+           t."manufactureyear",
+           t."manufactureyearfrom",
+           t."manufactureyearto",
+           t."salesorderlineid",
+           t."salesorderno",
+           t."stockcagestocklocationname",
+           t."trafficlightid",
+           t."stocklayerstocklocationfullname",
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR upper(t."assetserialno") = upper($4))
+      AND ($5 IS NULL OR t."assettypeid" = $5)
+      AND ($6 IS NULL OR t."badgeclientid" = $6)
+      AND ($7 IS NULL OR t."consignmentclientid" = $7)
+      AND ($8 IS NULL OR t."labelclientid" = $8)
+      AND ($9 IS NULL OR t."manufacturerid" = $9)
+      AND ($10 IS NULL OR t."manufactureyearfrom" = $10)
+      AND ($11 IS NULL OR t."manufactureyearto" = $11)
+      AND ($12 IS NULL OR upper(t."stockcagestocklocationname") = upper($12))
+      AND ($13 IS NULL OR t."returnreasonid" = $13)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_IsCheckedInServiceContractReqSummary
+CREATE TYPE dbo."usp_getsalesorderline_ischeckedinservicecontractreqsummary_row" AS ("assetcount" integer, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_ischeckedinservicecontractreqsummary"("assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_ischeckedinservicecontractreqsummary_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT count(*)::int FROM dbo."asset" x WHERE x."salesorderlineid" = t."salesorderlineid"),
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+      AND ($2 IS NULL OR t."consignmentclientid" = $2)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_LastCheckedIn
+CREATE TYPE dbo."usp_getsalesorderline_lastcheckedin_row" AS ("hascompleteassetserviceitem" boolean, "istriagecheckinandprocess" boolean, "salesorderlineid" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_lastcheckedin"()
+RETURNS SETOF dbo."usp_getsalesorderline_lastcheckedin_row" LANGUAGE sql STABLE AS $$
+    SELECT t."hascompleteassetserviceitem",
+           t."istriagecheckinandprocess",
+           t."salesorderlineid"
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_List
+CREATE TYPE dbo."usp_getsalesorderline_list_row" AS ("assetserialno" text, "salesorderid" integer, "assetmatchtypename" text, "assetstatusid" integer, "assetid" integer, "assetstatusname" text, "badgeclientname" text, "clientpalletref" text, "consignmentclientname" text, "dispatchorderid" integer, "dispatchordernotext" text, "hasdispatchorderid" integer, "labelclientname" text, "manufacturerserialno" text, "moduleserialno" text, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "filterassetmatchtypeid" integer, "transferfromoriginatorclientname" text, "transferfromsalesorderid" integer, "transferfromsalesorderno" text, "transfertosalesorderid" integer, "transfertosalesorderno" text, "hasassetid" integer, "hastransferfromsalesorderid" integer, "hastransfertosalesorderid" integer, "hasdropdown" boolean, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "originalservicecontractid" integer, "originalservicecontractname" text, "originalservicetypeid" integer, "servicecontractname" text, "hasservicecontractid" integer, "servicecontractid" integer, "hasoriginalservicecontractid" integer, "suggestedownerclientname" text, "stocklayerstocklocationfullname" text, "returnreasonname" text, "trackingcode" text, "salesorderlineinvoicestatusname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_list"("salesorderid" integer DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "originalservicecontractid" integer DEFAULT NULL, "originalservicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."salesorderid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetstatusid",
+           t."assetid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."badgeclientname",
+           t."clientpalletref",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."dispatchorderid",
+           t."dispatchordernotext",
+           t."hasdispatchorderid",
+           t."labelclientname",
+           t."manufacturerserialno",
+           t."moduleserialno",
+           t."salesorderlineid",
+           t."salesorderno",
+           t."trafficlightid",
+           t."filterassetmatchtypeid",
+           t."transferfromoriginatorclientname",
+           t."transferfromsalesorderid",
+           t."transferfromsalesorderno",
+           t."transfertosalesorderid",
+           t."transfertosalesorderno",
+           t."hasassetid",
+           t."hastransferfromsalesorderid",
+           t."hastransfertosalesorderid",
+           t."hasdropdown",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."originalassetmodelid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."originalassettypeid"),
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."originalmanufacturerid"),
+           t."originalmanufactureyear",
+           t."originalservicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."originalservicecontractid"),
+           t."originalservicetypeid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."hasservicecontractid",
+           t."servicecontractid",
+           t."hasoriginalservicecontractid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid"),
+           t."stocklayerstocklocationfullname",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."trackingcode",
+           t."salesorderlineinvoicestatusname"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+      AND ($2 IS NULL OR t."assetstatusid" = $2)
+      AND ($3 IS NULL OR t."filterassetmatchtypeid" = $3)
+      AND ($4 IS NULL OR t."originalservicecontractid" = $4)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_MissingFileRefID
+CREATE TYPE dbo."usp_getsalesorderline_missingfilerefid_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "ownerclientid" integer, "ownerclientname" text, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text, "checkedindate" date, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "locationid" integer, "stocklayerstocklocationfullname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_missingfilerefid"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "stocklayerstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_missingfilerefid_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."labelclientname",
+           t."manufacturerid",
+           t."manufacturername",
+           t."ownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderlineid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."trafficlightid",
+           t."weighbridgeticketname",
+           t."checkedindate",
+           t."stockcagestocklocationname",
+           t."stocklayerstocklocationname",
+           t."locationid",
+           t."stocklayerstocklocationfullname"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assetstatusid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($6 IS NULL OR t."manufacturerid" = $6)
+      AND ($7 IS NULL OR t."ownerclientid" = $7)
+      AND ($10 IS NULL OR upper(t."stockcagestocklocationname") = upper($10))
+      AND ($11 IS NULL OR upper(t."stocklayerstocklocationname") = upper($11))
+      AND ($12 IS NULL OR t."locationid" = $12)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_MoreWorkReq
+CREATE TYPE dbo."usp_getsalesorderline_moreworkreq_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindate" date, "compositeownerclientid" integer, "compositeownerclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "filterassetmatchtypeid" integer, "filterassetstatusid" integer, "instockhandlingunitstocklocationname" text, "instockstocklocationname" text, "instockstocklocationno" integer, "instockstocklocationstocklocationid" integer, "instockstocklocationstocklocationname" text, "locationid" integer, "locationname" text, "manufacturerid" integer, "manufacturername" text, "modelgroupname" text, "trafficlightid" integer, "salesorderlineid" integer, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer, "servicecontractname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_moreworkreq"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "checkedindate" date DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "instockhandlingunitstocklocationname" text DEFAULT NULL, "instockstocklocationname" text DEFAULT NULL, "instockstocklocationno" integer DEFAULT NULL, "instockstocklocationstocklocationid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_moreworkreq_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."checkedindate",
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."filterassetmatchtypeid",
+           t."filterassetstatusid",
+           t."instockhandlingunitstocklocationname",
+           t."instockstocklocationname",
+           t."instockstocklocationno",
+           t."instockstocklocationstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstocklocationstocklocationid"),
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."manufacturerid",
+           t."manufacturername",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."trafficlightid",
+           t."salesorderlineid",
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."modelgroupid",
+           t."workflowtypeid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assettypeid" = $3)
+      AND ($5 IS NULL OR t."compositeownerclientid" = $5)
+      AND ($6 IS NULL OR t."consignmentclientid" = $6)
+      AND ($7 IS NULL OR t."filterassetmatchtypeid" = $7)
+      AND ($8 IS NULL OR t."filterassetstatusid" = $8)
+      AND ($13 IS NULL OR t."locationid" = $13)
+      AND ($14 IS NULL OR t."manufacturerid" = $14)
+      AND ($15 IS NULL OR t."returnreasonid" = $15)
+      AND ($16 IS NULL OR t."modelgroupid" = $16)
+      AND ($17 IS NULL OR t."workflowtypeid" = $17)
+      AND ($18 IS NULL OR t."servicecontractid" = $18)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_OperativeDestructionList
+CREATE TYPE dbo."usp_getsalesorderline_operativedestructionlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "destroyedtext" text, "isdestroyed" boolean, "labelclientname" text, "manufacturername" text, "ownerclientname" text, "salesorderid" integer, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text, "stockcagestocklocationname" text, "stocklayerstocklocationfullname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_operativedestructionlist"("stockcagestocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_operativedestructionlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypename",
+           t."badgeclientname",
+           t."consignmentclientid",
+           t."destroyedtext",
+           t."isdestroyed",
+           t."labelclientname",
+           t."manufacturername",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderid",
+           t."salesorderlineid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."trafficlightid",
+           t."weighbridgeticketname",
+           t."stockcagestocklocationname",
+           t."stocklayerstocklocationfullname"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR upper(t."stockcagestocklocationname") = upper($1))
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_OperativeProcessingCalc
+CREATE FUNCTION dbo."usp_processsalesorderline_operativeprocessingcalc"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_OperativeProcessingCalc', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderLine_OperativeProcessingList
+CREATE TYPE dbo."usp_getsalesorderline_operativeprocessinglist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "noofcaps" integer, "operativeprocessingstatusname" text, "processedbyuid" integer, "processeddatetime" timestamp, "processeduserinitials" text, "servicecontractid" integer, "servicecontractname" text, "userroleid" integer, "userrolename" text, "assetstatusname" text, "dispatcheddate" date, "dispatchorderno" integer, "dispatchtoclientname" text, "dispatchtofulladdress" text, "servicetypename" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_operativeprocessinglist"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "processedbyuid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "userroleid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_operativeprocessinglist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."noofcaps",
+           t."operativeprocessingstatusname",
+           t."processedbyuid",
+           t."processeddatetime",
+           t."processeduserinitials",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."userroleid",
+           t."userrolename",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."dispatcheddate",
+           t."dispatchorderno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
+           t."dispatchtofulladdress",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid")
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($7 IS NULL OR t."servicecontractid" = $7)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_OperativeProcessingRefresh
+CREATE FUNCTION dbo."usp_processsalesorderline_operativeprocessingrefresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_OperativeProcessingRefresh', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderLine_OperativeProcessingRefresh, SalesOrderLine_OperativeSummarySubTotalList
+CREATE TYPE dbo."usp_getsalesorderline_operativesummarysubtotallist_row" AS ("assetcheckedincount" integer, "assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "destroyedcount" integer, "expectedoradditionalassetcheckedincount" integer, "foreignassetcheckedincount" integer, "functionaltestcount" integer, "functionaltestcriticalfailcount" integer, "functionaltestnoncriticalfailcount" integer, "functionaltestpassedwithoutrepaircount" integer, "functionaltestpassedwithrepaircount" integer, "loadtestcount" integer, "loadtestcriticalfailcount" integer, "loadtestnoncriticalfailcount" integer, "loadtestpassedwithoutrepaircount" integer, "loadtestpassedwithrepaircount" integer, "noofcapscount" integer, "packingcount" integer, "packingcriticalfailcount" integer, "packingnoncriticalfailcount" integer, "packingpassedwithoutrepaircount" integer, "packingpassedwithrepaircount" integer, "paintcheckcount" integer, "paintcheckcriticalfailcount" integer, "paintchecknoncriticalfailcount" integer, "paintcheckpassedwithoutrepaircount" integer, "paintcheckpassedwithrepaircount" integer, "processedbyuid" integer, "processeddate" date, "processeduserinitials" text, "servicecontractid" integer, "servicecontractname" text, "visualtestcount" integer, "visualtestcriticalfailcount" integer, "visualtestnoncriticalfailcount" integer, "visualtestpassedwithoutrepaircount" integer, "visualtestpassedwithrepaircount" integer, "userroleid" integer, "userrolename" text, "servicetypename" text, "checkinphotocount" integer, "dispatchorderpickcount" integer, "stocktakeassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_operativesummarysubtotallist"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "processedbyuid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "userroleid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_operativesummarysubtotallist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcheckedincount",
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."destroyedcount",
+           t."expectedoradditionalassetcheckedincount",
+           t."foreignassetcheckedincount",
+           t."functionaltestcount",
+           t."functionaltestcriticalfailcount",
+           t."functionaltestnoncriticalfailcount",
+           t."functionaltestpassedwithoutrepaircount",
+           t."functionaltestpassedwithrepaircount",
+           t."loadtestcount",
+           t."loadtestcriticalfailcount",
+           t."loadtestnoncriticalfailcount",
+           t."loadtestpassedwithoutrepaircount",
+           t."loadtestpassedwithrepaircount",
+           t."noofcapscount",
+           t."packingcount",
+           t."packingcriticalfailcount",
+           t."packingnoncriticalfailcount",
+           t."packingpassedwithoutrepaircount",
+           t."packingpassedwithrepaircount",
+           t."paintcheckcount",
+           t."paintcheckcriticalfailcount",
+           t."paintchecknoncriticalfailcount",
+           t."paintcheckpassedwithoutrepaircount",
+           t."paintcheckpassedwithrepaircount",
+           t."processedbyuid",
+           t."processeddate",
+           t."processeduserinitials",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."visualtestcount",
+           t."visualtestcriticalfailcount",
+           t."visualtestnoncriticalfailcount",
+           t."visualtestpassedwithoutrepaircount",
+           t."visualtestpassedwithrepaircount",
+           t."userroleid",
+           t."userrolename",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           t."checkinphotocount",
+           t."dispatchorderpickcount",
+           t."stocktakeassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($7 IS NULL OR t."servicecontractid" = $7)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_OperativeSummaryTotalList
+CREATE TYPE dbo."usp_getsalesorderline_operativesummarytotallist_row" AS ("assetcheckedincount" integer, "assetmodelid" integer, "assettypeid" integer, "consignmentclientid" integer, "destroyedcount" integer, "functionaltestcount" integer, "loadtestcount" integer, "packingcount" integer, "paintcheckcount" integer, "processedbyuid" integer, "processeddate" date, "processeduserinitials" text, "servicecontractid" integer, "visualtestcount" integer, "userroleid" integer, "userrolename" text, "checkinphotocount" integer, "dispatchorderpick" text, "stocktakeassetcount" integer, "capsappliedcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_operativesummarytotallist"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "processedbyuid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "userroleid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_operativesummarytotallist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcheckedincount",
+           t."assetmodelid",
+           t."assettypeid",
+           t."consignmentclientid",
+           t."destroyedcount",
+           t."functionaltestcount",
+           t."loadtestcount",
+           t."packingcount",
+           t."paintcheckcount",
+           t."processedbyuid",
+           t."processeddate",
+           t."processeduserinitials",
+           t."servicecontractid",
+           t."visualtestcount",
+           t."userroleid",
+           t."userrolename",
+           t."checkinphotocount",
+           t."dispatchorderpick",
+           t."stocktakeassetcount",
+           t."capsappliedcount"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($7 IS NULL OR t."servicecontractid" = $7)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_OriginalServiceContractID
+CREATE FUNCTION dbo."usp_processsalesorderline_originalservicecontractid"("consignmentclientid" integer DEFAULT NULL, "originalassetmodelid" integer DEFAULT NULL, "originalassettypeid" integer DEFAULT NULL, "originalmanufacturerid" integer DEFAULT NULL, "originalmanufactureyear" integer DEFAULT NULL, "originalservicecontractid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderline" AS t SET "consignmentclientid" = coalesce($1, t."consignmentclientid"), "originalassetmodelid" = coalesce($2, t."originalassetmodelid"), "originalassettypeid" = coalesce($3, t."originalassettypeid"), "originalmanufacturerid" = coalesce($4, t."originalmanufacturerid"), "originalmanufactureyear" = coalesce($5, t."originalmanufactureyear"), "originalservicecontractid" = coalesce($6, t."originalservicecontractid"), "salesorderid" = coalesce($7, t."salesorderid") WHERE t."salesorderlineid" = $8;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_OriginalServiceContractID', "usp_processsalesorderline_originalservicecontractid"."salesorderlineid", '@ConsignmentClientID=' || coalesce($1::text, 'NULL') || ', ' || '@OriginalAssetModelID=' || coalesce($2::text, 'NULL') || ', ' || '@OriginalAssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@OriginalManufacturerID=' || coalesce($4::text, 'NULL') || ', ' || '@OriginalManufactureYear=' || coalesce($5::text, 'NULL') || ', ' || '@OriginalServiceContractID=' || coalesce($6::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($7::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($8::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_OriginalServiceContractList
+CREATE TYPE dbo."usp_getsalesorderline_originalservicecontractlist_row" AS ("assetserialno" text, "consignmentclientid" integer, "isselected" boolean, "originalassetmodelid" integer, "originalassetmodelname" text, "originalassettypeid" integer, "originalassettypename" text, "originalmanufacturerid" integer, "originalmanufacturername" text, "originalmanufactureyear" integer, "originalservicecontractfullname" text, "salesorderid" integer, "salesorderlineid" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_originalservicecontractlist"("consignmentclientid" integer DEFAULT NULL, "originalassetmodelid" integer DEFAULT NULL, "originalassettypeid" integer DEFAULT NULL, "originalmanufacturerid" integer DEFAULT NULL, "originalmanufactureyear" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_originalservicecontractlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."consignmentclientid",
+           t."isselected",
+           t."originalassetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."originalassetmodelid"),
+           t."originalassettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."originalassettypeid"),
+           t."originalmanufacturerid",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."originalmanufacturerid"),
+           t."originalmanufactureyear",
+           t."originalservicecontractfullname",
+           t."salesorderid",
+           t."salesorderlineid"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+      AND ($2 IS NULL OR t."originalassetmodelid" = $2)
+      AND ($3 IS NULL OR t."originalassettypeid" = $3)
+      AND ($4 IS NULL OR t."originalmanufacturerid" = $4)
+      AND ($5 IS NULL OR t."originalmanufactureyear" = $5)
+      AND ($6 IS NULL OR t."salesorderid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_Overnight
+CREATE FUNCTION dbo."usp_processsalesorderline_overnight"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_Overnight', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderLine_ProcessingCheckInPhotoList
+CREATE TYPE dbo."usp_getsalesorderline_processingcheckinphotolist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkinphotodate" date, "consignmentclientid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "assetmatchtypename" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_processingcheckinphotolist"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "servicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_processingcheckinphotolist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."checkinphotodate",
+           t."consignmentclientid",
+           t."salesorderno",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."servicetypeid",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid")
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($6 IS NULL OR t."servicecontractid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ProcessingCheckedInList
+CREATE TYPE dbo."usp_getsalesorderline_processingcheckedinlist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkedindate" date, "consignmentclientid" integer, "noofcaps" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "assetreportstatusname" text, "actualdeliverydatetime" timestamp, "ischargeable" boolean, "servicetypeid" integer, "servicetypename" text, "handlingunitstocklocationname" text, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "cleanatcheckinynanswername" text, "repairatcheckinynanswername" text, "reverserepairchildassetserialno" text, "reverserepairparentassetserialno" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_processingcheckedinlist"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "servicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_processingcheckedinlist_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."checkedindate",
+           t."consignmentclientid",
+           t."noofcaps",
+           t."salesorderno",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."assetreportstatusname",
+           t."actualdeliverydatetime",
+           t."ischargeable",
+           t."servicetypeid",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           t."handlingunitstocklocationname",
+           t."stockcagestocklocationname",
+           t."stocklayerstocklocationname",
+           (SELECT x."ynanswername" FROM dbo."ynanswer" x WHERE x."ynanswerid" = t."cleanatcheckinynanswerid"),
+           (SELECT x."ynanswername" FROM dbo."ynanswer" x WHERE x."ynanswerid" = t."repairatcheckinynanswerid"),
+           t."reverserepairchildassetserialno",
+           t."reverserepairparentassetserialno"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($6 IS NULL OR t."servicecontractid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ProcessingComplete_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_processingcomplete_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_processingcomplete_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_processingcomplete_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ProcessingDestructionList
+CREATE TYPE dbo."usp_getsalesorderline_processingdestructionlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "destroyeddate" date, "servicecontractid" integer, "assetserialno" text, "salesorderno" integer, "servicecontractname" text, "assetreportstatusname" text, "servicetypeid" integer, "servicetypename" text, "destructioncertificateno" text, "isforeignasset" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_processingdestructionlist"("datefrom" timestamp DEFAULT NULL, "dateto" timestamp DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "servicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_processingdestructionlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           t."destroyeddate",
+           t."servicecontractid",
+           t."assetserialno",
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."assetreportstatusname",
+           t."servicetypeid",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           t."destructioncertificateno",
+           t."isforeignasset"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($6 IS NULL OR t."servicecontractid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ProcessingForeignAssetDecisionList
+CREATE TYPE dbo."usp_getsalesorderline_processingforeignassetdecisionlist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetreportstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "foreignassetdecisiondatetime" timestamp, "handlingunitstocklocationname" text, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "stocklayerstocklocationfullname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_processingforeignassetdecisionlist"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "servicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_processingforeignassetdecisionlist_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetreportstatusname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           t."foreignassetdecisiondatetime",
+           t."handlingunitstocklocationname",
+           t."salesorderno",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."servicetypeid",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           t."stocklayerstocklocationfullname"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($6 IS NULL OR t."servicecontractid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ProcessingList
+CREATE TYPE dbo."usp_getsalesorderline_processinglist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "destroyeddate" date, "dispatcheddate" date, "dispatchordernotext" text, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "isfunctionaltestcriticalfail" boolean, "isfunctionaltestfail" boolean, "isfunctionaltestpass" boolean, "isfunctionaltestpassafterrepair" boolean, "isloadtestcriticalfail" boolean, "isloadtestfail" boolean, "isloadtestpass" boolean, "isloadtestpassafterrepair" boolean, "ispackingcriticalfail" boolean, "ispackingfail" boolean, "ispackingpass" boolean, "ispackingpassafterrepair" boolean, "isvisualtestcriticalfail" boolean, "isvisualtestfail" boolean, "isvisualtestpass" boolean, "isvisualtestpassafterrepair" boolean, "assetreportstatusname" text, "compositeprocessingcompletedate" date, "transferfromoriginatorclientname" text, "transferfromsalesorderno" text, "transfertosalesorderno" text, "servicetypeid" integer, "servicetypename" text, "hasprocessingcomplete" boolean, "hasfunctionaltestcomplete" boolean, "hasloadtestcomplete" boolean, "haspackingcomplete" boolean, "hasvisualtestcomplete" boolean, "hascleaningcheckcomplete" boolean, "iscleaningcheckcriticalfail" boolean, "iscleaningcheckfail" boolean, "iscleaningcheckpass" boolean, "iscleaningcheckpassafterrepair" boolean, "criticalfailurecategoryname" text, "dispatchlayerstocklocationname" text, "dispatchpalletstocklocationname" text, "instockhandlingunitstocklocationname" text, "instockstockcagestocklocationname" text, "instockstocklayerstocklocationname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_processinglist"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "servicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_processinglist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           t."destroyeddate",
+           t."dispatcheddate",
+           t."dispatchordernotext",
+           t."salesorderno",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."isfunctionaltestcriticalfail",
+           t."isfunctionaltestfail",
+           t."isfunctionaltestpass",
+           t."isfunctionaltestpassafterrepair",
+           t."isloadtestcriticalfail",
+           t."isloadtestfail",
+           t."isloadtestpass",
+           t."isloadtestpassafterrepair",
+           t."ispackingcriticalfail",
+           t."ispackingfail",
+           t."ispackingpass",
+           t."ispackingpassafterrepair",
+           t."isvisualtestcriticalfail",
+           t."isvisualtestfail",
+           t."isvisualtestpass",
+           t."isvisualtestpassafterrepair",
+           t."assetreportstatusname",
+           t."compositeprocessingcompletedate",
+           t."transferfromoriginatorclientname",
+           t."transferfromsalesorderno",
+           t."transfertosalesorderno",
+           t."servicetypeid",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           t."hasprocessingcomplete",
+           t."hasfunctionaltestcomplete",
+           t."hasloadtestcomplete",
+           t."haspackingcomplete",
+           t."hasvisualtestcomplete",
+           t."hascleaningcheckcomplete",
+           t."iscleaningcheckcriticalfail",
+           t."iscleaningcheckfail",
+           t."iscleaningcheckpass",
+           t."iscleaningcheckpassafterrepair",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."dispatchlayerstocklocationname",
+           t."dispatchpalletstocklocationname",
+           t."instockhandlingunitstocklocationname",
+           t."instockstockcagestocklocationname",
+           t."instockstocklayerstocklocationname"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($6 IS NULL OR t."servicecontractid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ProcessingRefresh
+CREATE FUNCTION dbo."usp_processsalesorderline_processingrefresh"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ProcessingRefresh', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderLine_ProcessingSearch
+CREATE TYPE dbo."usp_getsalesorderline_processingsearch_row" AS ("assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "manufacturername" text, "moduleserialno" text, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_processingsearch"("dbsearchtext" text DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_processingsearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypename",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."manufacturername",
+           t."moduleserialno",
+           t."salesorderlineid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."trafficlightid",
+           t."weighbridgeticketname"
+    FROM dbo."salesorderline" t
+    WHERE ($2 IS NULL OR t."salesorderlineid" = $2)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ProcessingStocktakeAssetList
+CREATE TYPE dbo."usp_getsalesorderline_processingstocktakeassetlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetreportstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "stockcageresortdate" date);
+CREATE FUNCTION dbo."usp_getsalesorderline_processingstocktakeassetlist"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "servicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_processingstocktakeassetlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."assetreportstatusname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           t."salesorderno",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."servicetypeid",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           t."stockcageresortdate"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($6 IS NULL OR t."servicecontractid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ProcessingSummaryList
+CREATE TYPE dbo."usp_getsalesorderline_processingsummarylist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "processingcompletestocklocationcount" integer, "servicecontractid" integer, "totalfunctionaltestcompletecount" integer, "totalfunctionaltestcriticalfailcount" integer, "totalfunctionaltestfailcount" integer, "totalfunctionaltestpassafterrepaircount" integer, "totalfunctionaltestpasscount" integer, "totalloadtestcompletecount" integer, "totalloadtestcriticalfailcount" integer, "totalloadtestfailcount" integer, "totalloadtestpassafterrepaircount" integer, "totalloadtestpasscount" integer, "totalnoofcaps" text, "totalpackingtestcompletecount" integer, "totalpackingtestcriticalfailcount" integer, "totalpackingtestfailcount" integer, "totalpackingtestpassafterrepaircount" integer, "totalpackingtestpasscount" integer, "totalvisualtestcompletecount" integer, "totalvisualtestcriticalfailcount" integer, "totalvisualtestfailcount" integer, "totalvisualtestpassafterrepaircount" integer, "totalvisualtestpasscount" integer, "totalcheckedinassetcount" integer, "servicetypeid" integer, "criticalfailcount" integer, "dispatchedortransferredbeforeprocessingcompletecount" integer, "processingcompletecount" integer, "totalcheckinphotocount" integer, "totaldestroyedforeignassetcount" integer, "totaldestroyednonforeignassetcount" integer, "totalcleaningchecktestcompletecount" integer, "totalcleaningchecktestcriticalfailcount" integer, "totalcleaningchecktestfailcount" integer, "totalcleaningchecktestpassafterrepaircount" integer, "totalcleaningchecktestpasscount" integer, "totaladdedatcheckinexforeignassetcount" integer, "totalforeignassetconfirmedcount" integer, "totaloriginalforeignassetcount" integer, "totalallcheckedinexceptforeignasset" text, "totalstocktakeassetcount" integer, "totaldispatchpickcount" integer, "totalcleanatcheckincount" integer, "totalrepairatcheckincount" integer, "totalreverserepaircount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_processingsummarylist"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "servicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_processingsummarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           t."processingcompletestocklocationcount",
+           t."servicecontractid",
+           t."totalfunctionaltestcompletecount",
+           t."totalfunctionaltestcriticalfailcount",
+           t."totalfunctionaltestfailcount",
+           t."totalfunctionaltestpassafterrepaircount",
+           t."totalfunctionaltestpasscount",
+           t."totalloadtestcompletecount",
+           t."totalloadtestcriticalfailcount",
+           t."totalloadtestfailcount",
+           t."totalloadtestpassafterrepaircount",
+           t."totalloadtestpasscount",
+           t."totalnoofcaps",
+           t."totalpackingtestcompletecount",
+           t."totalpackingtestcriticalfailcount",
+           t."totalpackingtestfailcount",
+           t."totalpackingtestpassafterrepaircount",
+           t."totalpackingtestpasscount",
+           t."totalvisualtestcompletecount",
+           t."totalvisualtestcriticalfailcount",
+           t."totalvisualtestfailcount",
+           t."totalvisualtestpassafterrepaircount",
+           t."totalvisualtestpasscount",
+           t."totalcheckedinassetcount",
+           t."servicetypeid",
+           t."criticalfailcount",
+           t."dispatchedortransferredbeforeprocessingcompletecount",
+           t."processingcompletecount",
+           t."totalcheckinphotocount",
+           t."totaldestroyedforeignassetcount",
+           t."totaldestroyednonforeignassetcount",
+           t."totalcleaningchecktestcompletecount",
+           t."totalcleaningchecktestcriticalfailcount",
+           t."totalcleaningchecktestfailcount",
+           t."totalcleaningchecktestpassafterrepaircount",
+           t."totalcleaningchecktestpasscount",
+           t."totaladdedatcheckinexforeignassetcount",
+           t."totalforeignassetconfirmedcount",
+           t."totaloriginalforeignassetcount",
+           t."totalallcheckedinexceptforeignasset",
+           t."totalstocktakeassetcount",
+           t."totaldispatchpickcount",
+           t."totalcleanatcheckincount",
+           t."totalrepairatcheckincount",
+           t."totalreverserepaircount"
+    FROM dbo."salesorderline" t
+    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($6 IS NULL OR t."servicecontractid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_QuarantineList
+CREATE TYPE dbo."usp_getsalesorderline_quarantinelist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "quarantineaddcount" integer, "quarantineremovecount" integer, "quarantineaddpendingtransfercount" integer, "quarantineremovependingtransfercount" integer, "hasnoquarantineaddsalesorder" boolean, "hasnoquarantineremovesalesorder" boolean, "hasquarantineaddsalesorder" boolean, "hasquarantineremovesalesorder" boolean, "quarantineaddsalesorderid" integer, "quarantineaddsalesorderno" text, "quarantineremovesalesorderid" integer, "quarantineremovesalesorderno" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_quarantinelist"("consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_quarantinelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."quarantineaddcount",
+           t."quarantineremovecount",
+           t."quarantineaddpendingtransfercount",
+           t."quarantineremovependingtransfercount",
+           t."hasnoquarantineaddsalesorder",
+           t."hasnoquarantineremovesalesorder",
+           t."hasquarantineaddsalesorder",
+           t."hasquarantineremovesalesorder",
+           t."quarantineaddsalesorderid",
+           t."quarantineaddsalesorderno",
+           t."quarantineremovesalesorderid",
+           t."quarantineremovesalesorderno"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ReceivedAsset_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_receivedasset_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer, "totalrepatriationassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_receivedasset_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_receivedasset_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount",
+           t."totalrepatriationassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_RepatAllOwnerEmailList
+CREATE TYPE dbo."usp_getsalesorderline_repatallowneremaillist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "labelclientname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "salesorderlineid" integer, "salesorderno" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatallowneremaillist"()
+RETURNS SETOF dbo."usp_getsalesorderline_repatallowneremaillist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           t."assettypename",
+           t."badgeclientname",
+           t."compositedeliverydate",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."labelclientname",
+           t."manufacturername",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."salesorderlineid",
+           t."salesorderno"
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_RepatAllOwnerEmailSent
+CREATE FUNCTION dbo."usp_processsalesorderline_repatallowneremailsent"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_RepatAllOwnerEmailSent', "usp_processsalesorderline_repatallowneremailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_RepatAssetActionList
+CREATE TYPE dbo."usp_getsalesorderline_repatassetactionlist_row" AS ("assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "ownerclientname" text, "repatassetactionid" integer, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "repatassetdecisionname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatassetactionlist"("repatassetactionid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatassetactionlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypename",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."repatassetactionid",
+           t."salesorderlineid",
+           t."salesorderno",
+           t."trafficlightid",
+           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."repatassetdecisionid")
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_RepatAssetActionText
+CREATE TYPE dbo."usp_getsalesorderline_repatassetactiontext_row" AS ("clientid" integer, "filterassetmodelid" integer, "repatassetactiontextid" integer, "repatassetactionfulltext" text, "filterassettypeid" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatassetactiontext"("clientid" integer DEFAULT NULL, "filterassetmodelid" integer DEFAULT NULL, "filterassettypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatassetactiontext_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."filterassetmodelid",
+           t."repatassetactiontextid",
+           t."repatassetactionfulltext",
+           t."filterassettypeid"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_RepatAssetDecision
+CREATE FUNCTION dbo."usp_processsalesorderline_repatassetdecision"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "repatassetactiontextid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderline" AS t SET "assetmodelid" = coalesce($1, t."assetmodelid"), "assettypeid" = coalesce($2, t."assettypeid"), "ownerclientid" = coalesce($3, t."ownerclientid"), "repatassetactiontextid" = coalesce($4, t."repatassetactiontextid"), "repatassetdecisionid" = coalesce($5, t."repatassetdecisionid"), "servicecontractid" = coalesce($7, t."servicecontractid"), "clientinvoicegroupid" = coalesce($8, t."clientinvoicegroupid"), "clientinvoicegrouptypeid" = coalesce($9, t."clientinvoicegrouptypeid"), "consignmentclientid" = coalesce($10, t."consignmentclientid") WHERE t."salesorderlineid" = $6;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_RepatAssetDecision', "usp_processsalesorderline_repatassetdecision"."salesorderlineid", '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($3::text, 'NULL') || ', ' || '@RepatAssetActionTextID=' || coalesce($4::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($5::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($6::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($7::text, 'NULL') || ', ' || '@ClientInvoiceGroupID=' || coalesce($8::text, 'NULL') || ', ' || '@ClientInvoiceGroupTypeID=' || coalesce($9::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($10::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_RepatAssetDecisionInProgressList
+CREATE TYPE dbo."usp_getsalesorderline_repatassetdecisioninprogresslist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "labelclientname" text, "manufacturername" text, "ownerclientid" integer, "repatassetactiontext" text, "repatassetactiontextid" integer, "salesorderlineid" integer, "servicecontractid" integer, "servicecontractname" text, "shortrepatassetactiontext" text, "suggestedservicecontractid" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatassetdecisioninprogresslist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "repatassetactiontextid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatassetdecisioninprogresslist_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isselected",
+           t."labelclientname",
+           t."manufacturername",
+           t."ownerclientid",
+           t."repatassetactiontext",
+           t."repatassetactiontextid",
+           t."salesorderlineid",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."shortrepatassetactiontext",
+           t."suggestedservicecontractid"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."clientid" = $3)
+      AND ($4 IS NULL OR t."repatassetactiontextid" = $4)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND ($6 IS NULL OR t."ownerclientid" = $6)
+      AND ($7 IS NULL OR t."salesorderid" = $7)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_RepatAssetDecisionReviewList
+CREATE TYPE dbo."usp_getsalesorderline_repatassetdecisionreviewlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "compositerepatassetdecisionbyuid" integer, "compositerepatassetdecisiondate" date, "compositerepatassetdecisionid" integer, "compositerepatassetdecisionname" text, "compositerepatassetdecisiontext" text, "consignmentclientname" text, "hassalesorderid" integer, "iscompositelastrepatassetdecision" boolean, "locationid" integer, "ownerclientid" integer, "ownerclientname" text, "pendingtransfersalesorderid" integer, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "trafficlightid" integer, "transferfromsalesorderno" text, "transfertosalesorderno" text, "shortrepatassetactiontext" text, "locationname" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatassetdecisionreviewlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "compositerepatassetdecisionbyuid" integer DEFAULT NULL, "compositerepatassetdecisiondate" date DEFAULT NULL, "compositerepatassetdecisionid" integer DEFAULT NULL, "iscompositelastrepatassetdecision" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatassetdecisionreviewlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."compositerepatassetdecisionbyuid",
+           t."compositerepatassetdecisiondate",
+           t."compositerepatassetdecisionid",
+           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."compositerepatassetdecisionid"),
+           t."compositerepatassetdecisiontext",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."hassalesorderid",
+           t."iscompositelastrepatassetdecision",
+           t."locationid",
+           t."ownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."pendingtransfersalesorderid",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."trafficlightid",
+           t."transferfromsalesorderno",
+           t."transfertosalesorderno",
+           t."shortrepatassetactiontext",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."badgeclientname",
+           t."labelclientname",
+           t."manufacturername"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assetstatusid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($9 IS NULL OR t."locationid" = $9)
+      AND ($10 IS NULL OR t."ownerclientid" = $10)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_RepatAssetDispatchDestructionList
+CREATE TYPE dbo."usp_getsalesorderline_repatassetdispatchdestructionlist_row" AS ("approvedfordispatchcount" integer, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "allownersnotificationexpiredcount" boolean, "compositeownerclientid" integer, "compositeownerclientname" text, "isapprovable" boolean, "isdispatchable" boolean, "dispatchrequiredcount" integer, "approvedfordestructioncount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatassetdispatchdestructionlist"("compositeownerclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatassetdispatchdestructionlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."approvedfordispatchcount",
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."allownersnotificationexpiredcount",
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."isapprovable",
+           t."isdispatchable",
+           t."dispatchrequiredcount",
+           t."approvedfordestructioncount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."compositeownerclientid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_RepatList
+CREATE TYPE dbo."usp_getsalesorderline_repatlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "compositeownerclientid" integer, "consignmentclientname" text, "labelclientname" text, "locationid" integer, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "repatassetstatusid" integer, "repatassetstatusname" text, "repatsuggestedowneremailsentdatetime" timestamp, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "destructionapproveddatetime" timestamp, "dispatchapproveddatetime" timestamp, "repatallowneremailsentdatetime" timestamp, "compositeownerclientname" text, "consignmentclientid" integer, "dispatchorderid" integer, "hasdispatchorderid" integer, "locationname" text, "modelgroupid" integer, "modelgroupname" text, "returnreasonid" integer, "returnreasonname" text, "handlingunitstocklocationname" text, "stocklocationname" text, "stocklocationstocklocationname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatlist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "repatassetstatusid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "destructionapprovedfromdate" date DEFAULT NULL, "destructionapprovedtodate" date DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           t."compositedeliverydate",
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."labelclientname",
+           t."locationid",
+           t."manufacturername",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."repatassetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."repatassetstatusid"),
+           t."repatsuggestedowneremailsentdatetime",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."salesorderno",
+           t."trafficlightid",
+           t."destructionapproveddatetime",
+           t."dispatchapproveddatetime",
+           t."repatallowneremailsentdatetime",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."consignmentclientid",
+           t."dispatchorderid",
+           t."hasdispatchorderid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."modelgroupid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."handlingunitstocklocationname",
+           t."stocklocationname",
+           t."stocklocationstocklocationname"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."compositeownerclientid" = $3)
+      AND ($4 IS NULL OR t."locationid" = $4)
+      AND ($6 IS NULL OR t."salesorderid" = $6)
+      AND ($7 IS NULL OR t."consignmentclientid" = $7)
+      AND ($8 IS NULL OR t."modelgroupid" = $8)
+      AND ($9 IS NULL OR t."returnreasonid" = $9)
+      AND ($10 IS NULL OR t."destructionapproveddate" >= $10)
+      AND ($11 IS NULL OR t."destructionapproveddate"::date <= $11::date)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_RepatSuggestedOwnerEmailSent
+CREATE FUNCTION dbo."usp_processsalesorderline_repatsuggestedowneremailsent"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_RepatSuggestedOwnerEmailSent', "usp_processsalesorderline_repatsuggestedowneremailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_RepatSummaryList
+CREATE TYPE dbo."usp_getsalesorderline_repatsummarylist_row" AS ("allownersemailnotsentcount" boolean, "allownersemailsentcount" boolean, "allownersnotificationexpiredcount" boolean, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "compositeownerclientid" integer, "compositeownerclientname" text, "hasownerdecisioninprogress" boolean, "hasownerimportinprogress" boolean, "hassuggestedowneremailnotsent" boolean, "ownerdecisioninprogresscount" integer, "ownerimportinprogresscount" integer, "repatassetactionid" integer, "repatassetpendingcount" integer, "suggestedowneremailnotsentcount" integer, "suggestedowneremailsentcount" integer, "suggestedownernotificationexpiredcount" integer, "isnotindustrylist" boolean, "hasdispatchanddestruction" boolean, "dispatchrequiredcount" integer, "isimportable" boolean, "hasnoactiverepatassetsuggestedownerrecipient" boolean, "hasactiverepatassetsuggestedownerrecipient" boolean, "hasundorepatassetactionimportinprogress" boolean, "hasnoundorepatassetactionimportinprogress" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatsummarylist"("compositeownerclientid" integer DEFAULT NULL, "hassuggestedowneremailnotsent" boolean DEFAULT NULL, "hasactiverepatassetsuggestedownerrecipient" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatsummarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."allownersemailnotsentcount",
+           t."allownersemailsentcount",
+           t."allownersnotificationexpiredcount",
+           t."approvedfordestructioncount",
+           t."approvedfordispatchcount",
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."hasownerdecisioninprogress",
+           t."hasownerimportinprogress",
+           t."hassuggestedowneremailnotsent",
+           t."ownerdecisioninprogresscount",
+           t."ownerimportinprogresscount",
+           t."repatassetactionid",
+           t."repatassetpendingcount",
+           t."suggestedowneremailnotsentcount",
+           t."suggestedowneremailsentcount",
+           t."suggestedownernotificationexpiredcount",
+           t."isnotindustrylist",
+           t."hasdispatchanddestruction",
+           t."dispatchrequiredcount",
+           t."isimportable",
+           t."hasnoactiverepatassetsuggestedownerrecipient",
+           t."hasactiverepatassetsuggestedownerrecipient",
+           t."hasundorepatassetactionimportinprogress",
+           t."hasnoundorepatassetactionimportinprogress"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."compositeownerclientid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_Repatriated_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_repatriated_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatriated_reportlist"()
+RETURNS SETOF dbo."usp_getsalesorderline_repatriated_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_RepatriationTransferList
+CREATE TYPE dbo."usp_getsalesorderline_repatriationtransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientid" integer, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "consignmentclientid" integer, "handlingunitstocklocationname" text, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatriationtransferlist"()
+RETURNS SETOF dbo."usp_getsalesorderline_repatriationtransferlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."currentsalesorderid",
+           t."currentservicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."currentservicecontractid"),
+           t."filterassetstatusid",
+           t."isnotpendingtransfer",
+           t."ispendingtransfer",
+           t."isselected",
+           t."labelclientname",
+           t."locationid",
+           t."manufacturerid",
+           t."manufacturername",
+           t."ownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."pendingtransfersalesorderid",
+           t."pendingtransfersalesorderno",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."salesorderno",
+           t."stockcagestocklocationname",
+           t."trafficlightid",
+           t."consignmentclientid",
+           t."handlingunitstocklocationname",
+           t."criticalfailurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."stocklayerstocklocationfullname"
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_reportlist_row" AS ("consignmentclientid" integer, "salesorderid" integer, "assetreportstatusname" text, "salesorderno" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "checkedindate" date, "assettypename" text, "destroyeddate" date, "dispatcheddate" date, "dispatchordernotext" text, "isinstorage" boolean, "servicecontractname" text, "assetmodelid" integer, "assettypeid" integer, "assetmatchtypename" text, "isfunctionaltestcriticalfail" boolean, "isfunctionaltestfail" boolean, "isfunctionaltestpass" boolean, "isfunctionaltestpassafterrepair" boolean, "isloadtestcriticalfail" boolean, "isloadtestfail" boolean, "isloadtestpass" boolean, "isloadtestpassafterrepair" boolean, "ispackingcriticalfail" boolean, "ispackingfail" boolean, "ispackingpass" boolean, "ispackingpassafterrepair" boolean, "isvisualtestcriticalfail" boolean, "isvisualtestfail" boolean, "isvisualtestpass" boolean, "isvisualtestpassafterrepair" boolean, "noofcaps" integer, "servicecontractid" integer, "compositeprocessingcompletedate" date, "actualdeliverydate" date, "transferfromoriginatorclientname" text, "transferfromsalesorderno" text, "transfertosalesorderno" text, "dispatchtoclientname" text, "dispatchtoclientshortaddress" text, "lastprocesseddate" date, "manufacturername" text, "servicetypename" text, "assetreportoutcomename" text, "originatorclientname" text, "servicetypeid" integer, "hasprocessingcomplete" boolean, "criticalfailserviceitemnotes" text, "hasfunctionaltestcomplete" boolean, "hasloadtestcomplete" boolean, "haspackingcomplete" boolean, "hasvisualtestcomplete" boolean, "hascleaningcheckcomplete" boolean, "iscleaningcheckcriticalfail" boolean, "iscleaningcheckfail" boolean, "iscleaningcheckpass" boolean, "iscleaningcheckpassafterrepair" boolean, "hascheckinphoto" boolean, "criticalfailurecategoryname" text, "isallinstockandnotinstorage" boolean, "dispatchlayerstocklocationname" text, "dispatchpalletstocklocationname" text, "instockhandlingunitstocklocationname" text, "instocklocationname" text, "instockstockcagestocklocationname" text, "instockstocklayerstocklocationname" text, "instockstocklocationstocklocationname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_reportlist"("consignmentclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "actualdeliverydatefrom" date DEFAULT NULL, "actualdeliverydateto" date DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "servicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           t."salesorderid",
+           t."assetreportstatusname",
+           t."salesorderno",
+           t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."checkedindate",
+           t."assettypename",
+           t."destroyeddate",
+           t."dispatcheddate",
+           t."dispatchordernotext",
+           t."isinstorage",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."assetmodelid",
+           t."assettypeid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."isfunctionaltestcriticalfail",
+           t."isfunctionaltestfail",
+           t."isfunctionaltestpass",
+           t."isfunctionaltestpassafterrepair",
+           t."isloadtestcriticalfail",
+           t."isloadtestfail",
+           t."isloadtestpass",
+           t."isloadtestpassafterrepair",
+           t."ispackingcriticalfail",
+           t."ispackingfail",
+           t."ispackingpass",
+           t."ispackingpassafterrepair",
+           t."isvisualtestcriticalfail",
+           t."isvisualtestfail",
+           t."isvisualtestpass",
+           t."isvisualtestpassafterrepair",
+           t."noofcaps",
+           t."servicecontractid",
+           t."compositeprocessingcompletedate",
+           t."actualdeliverydate",
+           t."transferfromoriginatorclientname",
+           t."transferfromsalesorderno",
+           t."transfertosalesorderno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
+           t."dispatchtoclientshortaddress",
+           t."lastprocesseddate",
+           t."manufacturername",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           t."assetreportoutcomename",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."servicetypeid",
+           t."hasprocessingcomplete",
+           t."criticalfailserviceitemnotes",
+           t."hasfunctionaltestcomplete",
+           t."hasloadtestcomplete",
+           t."haspackingcomplete",
+           t."hasvisualtestcomplete",
+           t."hascleaningcheckcomplete",
+           t."iscleaningcheckcriticalfail",
+           t."iscleaningcheckfail",
+           t."iscleaningcheckpass",
+           t."iscleaningcheckpassafterrepair",
+           t."hascheckinphoto",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."isallinstockandnotinstorage",
+           t."dispatchlayerstocklocationname",
+           t."dispatchpalletstocklocationname",
+           t."instockhandlingunitstocklocationname",
+           t."instocklocationname",
+           t."instockstockcagestocklocationname",
+           t."instockstocklayerstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstocklocationstocklocationid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+      AND ($2 IS NULL OR t."salesorderid" = $2)
+      AND ($3 IS NULL OR t."assetmodelid" = $3)
+      AND ($4 IS NULL OR t."assettypeid" = $4)
+      AND ($5 IS NULL OR t."servicecontractid" = $5)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_SalesOrderLineInvoiceStatusID
+CREATE FUNCTION dbo."usp_processsalesorderline_salesorderlineinvoicestatusid"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_SalesOrderLineInvoiceStatusID', NULL, '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ServiceContractID
+CREATE TYPE dbo."usp_getsalesorderline_servicecontractid_row" AS ("assetmodelid" integer, "assetserialno" text, "assettypeid" integer, "manufacturerid" integer, "salesorderlineid" integer, "servicecontractid" integer, "manufactureyear" integer, "isassetmodelreq" boolean, "isbadgeclientreq" boolean, "islabelclientreq" boolean, "ismanufacturerserialnoreq" boolean, "ismoduleserialnoreq" boolean, "ismanufacturerreq" boolean, "ismanufactureyearreq" boolean, "isservicecontractlookupcomplete" boolean, "isnoofcapsreq" boolean, "salesorderid" integer, "assetmatchtypeid" integer, "ischeckinphotoreq" boolean, "isautodestructionapprovedoncheckin" boolean, "istriagerefurbishment" boolean, "modelgroupname" text, "suggestedownerclientid" integer, "iscleanatcheckinreq" boolean, "isrepairatcheckinreq" boolean, "issimrecoveryatdestruction" boolean, "isrepatriation" boolean, "webuid" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_servicecontractid"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "assetmatchtypeid" integer DEFAULT NULL, "suggestedownerclientid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_servicecontractid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetserialno",
+           t."assettypeid",
+           t."manufacturerid",
+           t."salesorderlineid",
+           t."servicecontractid",
+           t."manufactureyear",
+           t."isassetmodelreq",
+           t."isbadgeclientreq",
+           t."islabelclientreq",
+           t."ismanufacturerserialnoreq",
+           t."ismoduleserialnoreq",
+           t."ismanufacturerreq",
+           t."ismanufactureyearreq",
+           t."isservicecontractlookupcomplete",
+           t."isnoofcapsreq",
+           t."salesorderid",
+           t."assetmatchtypeid",
+           t."ischeckinphotoreq",
+           t."isautodestructionapprovedoncheckin",
+           t."istriagerefurbishment",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."suggestedownerclientid",
+           t."iscleanatcheckinreq",
+           t."isrepairatcheckinreq",
+           t."issimrecoveryatdestruction",
+           t."isrepatriation",
+           t."webuid"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assettypeid" = $3)
+      AND ($4 IS NULL OR t."manufacturerid" = $4)
+      AND ($5 IS NULL OR t."salesorderlineid" = $5)
+      AND ($6 IS NULL OR t."manufactureyear" = $6)
+      AND ($7 IS NULL OR t."salesorderid" = $7)
+      AND ($9 IS NULL OR t."suggestedownerclientid" = $9)
+      AND ($10 IS NULL OR t."webuid" = $10)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ServiceContractID
+CREATE FUNCTION dbo."usp_processsalesorderline_servicecontractid"("servicecontractid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "manufactureyearfrom" integer DEFAULT NULL, "manufactureyearto" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderline" AS t SET "servicecontractid" = coalesce($1, t."servicecontractid"), "assetmodelid" = coalesce($2, t."assetmodelid"), "assetserialno" = coalesce($3, t."assetserialno"), "assettypeid" = coalesce($4, t."assettypeid"), "consignmentclientid" = coalesce($7, t."consignmentclientid"), "manufacturerid" = coalesce($8, t."manufacturerid"), "manufactureyearfrom" = coalesce($9, t."manufactureyearfrom"), "manufactureyearto" = coalesce($10, t."manufactureyearto"), "stockcagestocklocationname" = coalesce($11, t."stockcagestocklocationname"), "badgeclientid" = coalesce($12, t."badgeclientid"), "labelclientid" = coalesce($13, t."labelclientid") WHERE t."salesorderlineid" = $14;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ServiceContractID', "usp_processsalesorderline_servicecontractid"."salesorderlineid", '@ServiceContractID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetModelID=' || coalesce($2::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($3::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($4::text, 'NULL') || ', ' || '@CheckedInDateFrom=' || coalesce($5::text, 'NULL') || ', ' || '@CheckedInDateTo=' || coalesce($6::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($7::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufactureYearFrom=' || coalesce($9::text, 'NULL') || ', ' || '@ManufactureYearTo=' || coalesce($10::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($11::text, 'NULL') || ', ' || '@BadgeClientID=' || coalesce($12::text, 'NULL') || ', ' || '@LabelClientID=' || coalesce($13::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($14::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ServiceContractTransferList
+CREATE TYPE dbo."usp_getsalesorderline_servicecontracttransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_servicecontracttransferlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isnotpendingtransfer" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_servicecontracttransferlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."currentsalesorderid",
+           t."currentservicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."currentservicecontractid"),
+           t."filterassetstatusid",
+           t."isnotpendingtransfer",
+           t."ispendingtransfer",
+           t."isselected",
+           t."labelclientname",
+           t."locationid",
+           t."manufacturerid",
+           t."manufacturername",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."pendingtransfersalesorderid",
+           t."pendingtransfersalesorderno",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."salesorderno",
+           t."stockcagestocklocationname",
+           t."trafficlightid",
+           t."criticalfailurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."stocklayerstocklocationfullname"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assettypeid" = $3)
+      AND ($4 IS NULL OR t."consignmentclientid" = $4)
+      AND ($7 IS NULL OR t."filterassetstatusid" = $7)
+      AND ($9 IS NULL OR t."locationid" = $9)
+      AND ($10 IS NULL OR t."manufacturerid" = $10)
+      AND ($11 IS NULL OR t."salesorderid" = $11)
+      AND ($12 IS NULL OR upper(t."stockcagestocklocationname") = upper($12))
+      AND ($13 IS NULL OR t."criticalfailurecategoryid" = $13)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_SimpleList
+CREATE TYPE dbo."usp_getsalesorderline_simplelist_row" AS ("assetid" integer, "salesorderlineid" integer, "salesorderno" integer, "clientid" integer, "salesorderid" integer, "salesorderlinetext" text, "isinstock" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_simplelist"("assetid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."salesorderlineid",
+           t."salesorderno",
+           t."clientid",
+           t."salesorderid",
+           t."salesorderlinetext",
+           t."isinstock"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+      AND ($2 IS NULL OR t."salesorderlineid" = $2)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_StockLayerStockLocationEditor
+CREATE TYPE dbo."usp_getsalesorderline_stocklayerstocklocationeditor_row" AS ("assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "deliverypalletstocklocationid" integer, "deliverypalletstocklocationname" text, "isnoofcapsreq" boolean, "noofcaps" integer, "salesorderlineid" integer, "servicecontractfullname" text, "trafficlightid" integer, "consignmentclientname" text, "assetid" integer, "hascheckinphoto" boolean, "dispatchorderid" integer, "hasdispatchorderid" integer, "criticalfailurecategoryname" text, "isconveyor" boolean, "isdispatchlayer" boolean, "stocklocationfullname" text, "parentstocklocationfullname" text, "modelgroupname" text, "compositeownerclientname" text, "returnreasonname" text, "cleanatcheckinynanswerid" integer, "repairatcheckinynanswerid" integer, "reverserepairynanswerid" integer, "iscleanatcheckinreq" boolean, "isrepairatcheckinreq" boolean, "isreverserepairreq" boolean, "reverserepairparentassetinstanceid" integer, "assetinstanceid" integer, "locationid" integer, "isreverserepairchildassetreq" boolean, "workreqatcheckinynanswerid_isyes" text, "workflowtypename" text, "workflowtypetrafficlightid" integer, "moreworkreqynanswerid" integer, "workreqatcheckinynanswerid" integer, "workreqatcheckinynanswerid_isno" text, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_stocklayerstocklocationeditor"("salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_stocklayerstocklocationeditor_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypename",
+           t."deliverypalletstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
+           t."isnoofcapsreq",
+           t."noofcaps",
+           t."salesorderlineid",
+           t."servicecontractfullname",
+           t."trafficlightid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."assetid",
+           t."hascheckinphoto",
+           t."dispatchorderid",
+           t."hasdispatchorderid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."isconveyor",
+           t."isdispatchlayer",
+           t."stocklocationfullname",
+           t."parentstocklocationfullname",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."cleanatcheckinynanswerid",
+           t."repairatcheckinynanswerid",
+           t."reverserepairynanswerid",
+           t."iscleanatcheckinreq",
+           t."isrepairatcheckinreq",
+           t."isreverserepairreq",
+           t."reverserepairparentassetinstanceid",
+           t."assetinstanceid",
+           t."locationid",
+           t."isreverserepairchildassetreq",
+           t."workreqatcheckinynanswerid_isyes",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."workflowtypetrafficlightid",
+           t."moreworkreqynanswerid",
+           t."workreqatcheckinynanswerid",
+           t."workreqatcheckinynanswerid_isno",
+           t."isgasregulator"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_StockLayerStockLocationID
+CREATE FUNCTION dbo."usp_processsalesorderline_stocklayerstocklocationid"(INOUT "salesorderlineid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "stocklayerstocklocationname" text DEFAULT NULL, "noofcaps" integer DEFAULT NULL, "cleanatcheckinynanswerid" integer DEFAULT NULL, "repairatcheckinynanswerid" integer DEFAULT NULL, "reverserepairynanswerid" integer DEFAULT NULL, "moreworkreqynanswerid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL, "screenconveyormodeid" integer DEFAULT NULL, "screendeliverypalletstocklocationid" integer DEFAULT NULL, "screendispatchorderid" integer DEFAULT NULL, "screenstockcagestocklocationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."salesorderline" AS t ("stockcagestocklocationname", "stocklayerstocklocationname", "noofcaps", "cleanatcheckinynanswerid", "repairatcheckinynanswerid", "reverserepairynanswerid", "moreworkreqynanswerid", "webuid", "screenconveyormodeid", "screendeliverypalletstocklocationid", "screendispatchorderid", "screenstockcagestocklocationid") VALUES ($2, $3, $4, $5, $6, $7, $8, $9, $10, $11, $12, $13) RETURNING t."salesorderlineid" INTO "usp_processsalesorderline_stocklayerstocklocationid"."salesorderlineid";
+    ELSE
+        UPDATE dbo."salesorderline" AS t SET "stockcagestocklocationname" = coalesce($2, t."stockcagestocklocationname"), "stocklayerstocklocationname" = coalesce($3, t."stocklayerstocklocationname"), "noofcaps" = coalesce($4, t."noofcaps"), "cleanatcheckinynanswerid" = coalesce($5, t."cleanatcheckinynanswerid"), "repairatcheckinynanswerid" = coalesce($6, t."repairatcheckinynanswerid"), "reverserepairynanswerid" = coalesce($7, t."reverserepairynanswerid"), "moreworkreqynanswerid" = coalesce($8, t."moreworkreqynanswerid"), "webuid" = coalesce($9, t."webuid"), "screenconveyormodeid" = coalesce($10, t."screenconveyormodeid"), "screendeliverypalletstocklocationid" = coalesce($11, t."screendeliverypalletstocklocationid"), "screendispatchorderid" = coalesce($12, t."screendispatchorderid"), "screenstockcagestocklocationid" = coalesce($13, t."screenstockcagestocklocationid") WHERE t."salesorderlineid" = $1;
+    END IF;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_StockLayerStockLocationID', "usp_processsalesorderline_stocklayerstocklocationid"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@StockLayerStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@NoOfCaps=' || coalesce($4::text, 'NULL') || ', ' || '@CleanAtCheckInYNAnswerID=' || coalesce($5::text, 'NULL') || ', ' || '@RepairAtCheckInYNAnswerID=' || coalesce($6::text, 'NULL') || ', ' || '@ReverseRepairYNAnswerID=' || coalesce($7::text, 'NULL') || ', ' || '@MoreWorkReqYNAnswerID=' || coalesce($8::text, 'NULL') || ', ' || '@WebUID=' || coalesce($9::text, 'NULL') || ', ' || '@ScreenConveyorModeID=' || coalesce($10::text, 'NULL') || ', ' || '@ScreenDeliveryPalletStockLocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ScreenDispatchOrderID=' || coalesce($12::text, 'NULL') || ', ' || '@ScreenStockCageStockLocationID=' || coalesce($13::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_Stored_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_stored_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_stored_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_stored_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_Summary_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_summary_reportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "consignmentarrivedwaitingcheckincount" integer, "consignmentclientid" integer, "refurbisheddispatchedcount" integer, "refurbishedlocationcount" integer, "refurbishedoutstandingcount" integer, "returntomanufacturerdispatchedcount" integer, "returntomanufacturerlocationcount" integer, "returntomanufactureroutstandingcount" integer, "returntootherpartydispatchedcount" integer, "returntootherpartyoutstandingcount" integer, "scrapdestroyedcount" integer, "scrapwaitingcount" integer, "totalconsignmentarrivedpercentage" numeric, "totalcount" integer, "totalrefurbishedcount" integer, "totalrefurbishedpercentage" numeric, "totalreturntomanufacturercount" integer, "totalreturntomanufacturerpercentage" numeric, "totalreturntootherpartycount" integer, "totalreturntootherpartypercentage" numeric, "totalscrapcount" integer, "totalscrappercentage" numeric, "totalwipcount" integer, "totalwippercentage" numeric, "wipwaitingdecisioncount" integer, "wipwaitingprocessingcount" integer, "totaltransferredpercentage" numeric, "transferredcount" integer, "filtersalesorderid" integer, "filterservicecontractid" integer, "filterservicetypeid" integer, "checkinphotocount" integer, "checkedinphotoreqcount" integer, "checkedinphotoreqpercentage" numeric, "checkedinservicecontractreqpercentage" numeric, "checkedinservicecontractreqcount" integer, "instocknotinstoragecount" integer, "instoragecount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_summary_reportlist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "actualdeliverydatefrom" date DEFAULT NULL, "actualdeliverydateto" date DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "filtersalesorderid" integer DEFAULT NULL, "filterservicecontractid" integer DEFAULT NULL, "filterservicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_summary_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assetmodelname",
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentarrivedwaitingcheckincount",
+           t."consignmentclientid",
+           t."refurbisheddispatchedcount",
+           t."refurbishedlocationcount",
+           t."refurbishedoutstandingcount",
+           t."returntomanufacturerdispatchedcount",
+           t."returntomanufacturerlocationcount",
+           t."returntomanufactureroutstandingcount",
+           t."returntootherpartydispatchedcount",
+           t."returntootherpartyoutstandingcount",
+           t."scrapdestroyedcount",
+           t."scrapwaitingcount",
+           t."totalconsignmentarrivedpercentage",
+           t."totalcount",
+           t."totalrefurbishedcount",
+           t."totalrefurbishedpercentage",
+           t."totalreturntomanufacturercount",
+           t."totalreturntomanufacturerpercentage",
+           t."totalreturntootherpartycount",
+           t."totalreturntootherpartypercentage",
+           t."totalscrapcount",
+           t."totalscrappercentage",
+           t."totalwipcount",
+           t."totalwippercentage",
+           t."wipwaitingdecisioncount",
+           t."wipwaitingprocessingcount",
+           t."totaltransferredpercentage",
+           t."transferredcount",
+           t."filtersalesorderid",
+           t."filterservicecontractid",
+           t."filterservicetypeid",
+           t."checkinphotocount",
+           t."checkedinphotoreqcount",
+           t."checkedinphotoreqpercentage",
+           t."checkedinservicecontractreqpercentage",
+           t."checkedinservicecontractreqcount",
+           t."instocknotinstoragecount",
+           t."instoragecount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."consignmentclientid" = $3)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_TriageAsset_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_triageasset_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_triageasset_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_triageasset_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_UndoApproveAllForDispatch
+CREATE FUNCTION dbo."usp_processsalesorderline_undoapproveallfordispatch"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchapproveddate" date DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoApproveAllForDispatch', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@DispatchApprovedDate=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@IsInStorage=' || coalesce($6::text, 'NULL') || ', ' || '@IsNotInStorage=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($11::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($12::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($13::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($14::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($15::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_UndoDestructionApproval
+CREATE FUNCTION dbo."usp_processsalesorderline_undodestructionapproval"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoDestructionApproval', "usp_processsalesorderline_undodestructionapproval"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_UndoDispatchApprovalList
+CREATE TYPE dbo."usp_getsalesorderline_undodispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "dispatchapproveddate" date, "isinstorage" boolean, "isnotinstorage" boolean, "isselected" boolean, "locationid" integer, "locationname" text, "manufacturerid" integer, "manufacturername" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "dispatchorderid" integer, "dispatchapprovedbyuid" integer, "dispatchapproveddatetime" timestamp, "dispatchapproveduserinitials" text, "undo" boolean, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "salesorderno" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "consignmentclientid" integer, "consignmentclientname" text, "dispatchapprovedstatusname" text, "stocklocationfullname" text, "stocklocationname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_undodispatchapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchapproveddate" date DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "dispatchapprovedbyuid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."dispatchapproveddate",
+           t."isinstorage",
+           t."isnotinstorage",
+           t."isselected",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."manufacturerid",
+           t."manufacturername",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."trafficlightid",
+           t."dispatchorderid",
+           t."dispatchapprovedbyuid",
+           t."dispatchapproveddatetime",
+           t."dispatchapproveduserinitials",
+           t."undo",
+           t."handlingunitstocklocationname",
+           t."repatassetdecisionid",
+           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."repatassetdecisionid"),
+           t."salesorderno",
+           t."criticalfailurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."dispatchapprovedstatusname" FROM dbo."dispatchapprovedstatus" x WHERE x."dispatchapprovedstatusid" = t."dispatchapprovedstatusid"),
+           t."stocklocationfullname",
+           t."stocklocationname"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assettypeid" = $3)
+      AND ($4 IS NULL OR t."dispatchapproveddate" = $4)
+      AND (NOT coalesce($5, false) OR t."isinstorage")
+      AND (NOT coalesce($6, false) OR t."isnotinstorage")
+      AND ($7 IS NULL OR t."locationid" = $7)
+      AND ($8 IS NULL OR t."manufacturerid" = $8)
+      AND ($9 IS NULL OR t."salesorderid" = $9)
+      AND ($10 IS NULL OR t."dispatchorderid" = $10)
+      AND ($12 IS NULL OR upper(t."handlingunitstocklocationname") = upper($12))
+      AND ($13 IS NULL OR t."repatassetdecisionid" = $13)
+      AND ($14 IS NULL OR t."criticalfailurecategoryid" = $14)
+      AND ($15 IS NULL OR t."consignmentclientid" = $15)
+      AND ($16 IS NULL OR upper(t."stocklocationname") = upper($16))
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_UndoForeignAssetDecision
+CREATE FUNCTION dbo."usp_processsalesorderline_undoforeignassetdecision"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoForeignAssetDecision', "usp_processsalesorderline_undoforeignassetdecision"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_UndoIncorrectlyDestroyedAsset
+CREATE FUNCTION dbo."usp_processsalesorderline_undoincorrectlydestroyedasset"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoIncorrectlyDestroyedAsset', "usp_processsalesorderline_undoincorrectlydestroyedasset"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_UndoRepatAssetDecision
+CREATE FUNCTION dbo."usp_processsalesorderline_undorepatassetdecision"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoRepatAssetDecision', "usp_processsalesorderline_undorepatassetdecision"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_UpdateOwnerClient
+CREATE FUNCTION dbo."usp_processsalesorderline_updateownerclient"("newownerclientid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."salesorderline" AS t SET "newownerclientid" = coalesce($1, t."newownerclientid") WHERE t."salesorderlineid" = $2;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UpdateOwnerClient', "usp_processsalesorderline_updateownerclient"."salesorderlineid", '@NewOwnerClientID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_UpdateServiceContract
+CREATE FUNCTION dbo."usp_processsalesorderline_updateservicecontract"("assettypeid" integer DEFAULT NULL, "newservicecontractid" integer DEFAULT NULL, "newservicecontractisactive" boolean DEFAULT NULL, "newservicecontractname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "iscopyallserviceitem" boolean DEFAULT NULL, "isignorecopyallserviceitemvalidation" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UpdateServiceContract', NULL, '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@NewServiceContractID=' || coalesce($2::text, 'NULL') || ', ' || '@NewServiceContractIsActive=' || coalesce($3::text, 'NULL') || ', ' || '@NewServiceContractName=' || coalesce($4::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($5::text, 'NULL') || ', ' || '@IsCopyAllServiceItem=' || coalesce($6::text, 'NULL') || ', ' || '@IsIgnoreCopyAllServiceItemValidation=' || coalesce($7::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ValidImport
+CREATE TYPE dbo."usp_getsalesorderline_validimport_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "importorderlineid" integer, "manufacturername" text, "manufactureyear" integer, "rowno" integer, "salesorderid" integer, "servicecontractname" text, "clientpalletref" text, "suggestedownerclientname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_validimport"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           t."assettypename",
+           t."importorderlineid",
+           t."manufacturername",
+           t."manufactureyear",
+           t."rowno",
+           t."salesorderid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."clientpalletref",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_Validate
+CREATE TYPE dbo."usp_getsalesorderline_validate_row" AS ("assetserialno" text, "recordstatus" text, "isuservisible" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_validate"("isuservisible" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_validate_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."recordstatus",
+           t."isuservisible"
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_WebAuditTrail
+CREATE TYPE dbo."usp_getsalesorderline_webaudittrail_row" AS ("assetid" integer, "auditdatetime" timestamp, "auditname" text, "clientid" integer, "destroyeddate" date, "destructioncertificatenotext" text, "filereffullname" text, "filerefid" integer, "hasdestructioncertificateid" integer, "hasfile" boolean, "notes" text, "salesorderlinefileid" integer, "salesorderlineid" integer, "salesorderno" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_webaudittrail"("assetid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_webaudittrail_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."auditdatetime",
+           t."auditname",
+           t."clientid",
+           t."destroyeddate",
+           t."destructioncertificatenotext",
+           t."filereffullname",
+           t."filerefid",
+           t."hasdestructioncertificateid",
+           t."hasfile",
+           t."notes",
+           t."salesorderlinefileid",
+           t."salesorderlineid",
+           t."salesorderno"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+      AND ($2 IS NULL OR t."salesorderlineid" = $2)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderLineFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderLineFile
+CREATE TYPE dbo."usp_getsalesorderlinefile_row" AS ("clientid" integer, "fileextension" text, "filename" text, "iswebaccessible" boolean, "salesorderlinefileid" integer, "contenttype" text, "filefullname" text, "filestoragename" text);
+CREATE FUNCTION dbo."usp_getsalesorderlinefile"("salesorderlinefileid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderlinefile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."fileextension",
+           t."filename",
+           t."iswebaccessible",
+           t."salesorderlinefileid",
+           t."contenttype",
+           t."filefullname",
+           t."filestoragename"
+    FROM dbo."salesorderlinefile" t
+    WHERE ($1 IS NULL OR t."salesorderlinefileid" = $1)
+    ORDER BY t."salesorderlinefileid"
+$$;
+
+-- Silos/SalesOrderLineFile_Import
+CREATE FUNCTION dbo."usp_processsalesorderlinefile_import"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineFile_Import', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderLineImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderLineImport_Delete
+CREATE FUNCTION dbo."usp_processsalesorderlineimport_delete"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."salesorderlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineImport_Delete', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLineImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processsalesorderlineimport_deleteinvalid"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."salesorderlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineImport_DeleteInvalid', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLineImport_Validate
+CREATE FUNCTION dbo."usp_processsalesorderlineimport_validate"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineImport_Validate', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderLoad
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderLoad
+CREATE TYPE dbo."usp_getsalesorderload_row" AS ("drivername" text, "haulierbookingref" text, "haulierid" integer, "loadtypeid" integer, "notes" text, "salesorderloadid" integer, "vehiclereg" text, "salesordercount" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "salesorderloadstatusname" text, "trafficlightid" integer, "iscancelled" boolean, "iscomplete" boolean, "isdelivered" boolean, "addedtext" text, "cancelledtext" boolean, "loadfullname" text, "isdeliveredpartial" boolean, "originatorclientnametext" text, "loadnotext" text);
+CREATE FUNCTION dbo."usp_getsalesorderload"("salesorderloadid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderload_row" LANGUAGE sql STABLE AS $$
+    SELECT t."drivername",
+           t."haulierbookingref",
+           t."haulierid",
+           t."loadtypeid",
+           t."notes",
+           t."salesorderloadid",
+           t."vehiclereg",
+           (SELECT count(*)::int FROM dbo."salesorder" x WHERE x."salesorderloadid" = t."salesorderloadid"),
+           t."scheduledcollectiondate",
+           t."scheduleddeliverydate",
+           t."salesorderloadstatusname",
+           t."trafficlightid",
+           t."iscancelled",
+           t."iscomplete",
+           t."isdelivered",
+           t."addedtext",
+           t."cancelledtext",
+           t."loadfullname",
+           t."isdeliveredpartial",
+           t."originatorclientnametext",
+           t."loadnotext"
+    FROM dbo."salesorderload" t
+    WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
+    ORDER BY t."salesorderloadid"
+$$;
+
+-- Silos/SalesOrderLoad
+CREATE FUNCTION dbo."usp_savesalesorderload"("drivername" text DEFAULT NULL, "haulierbookingref" text DEFAULT NULL, "haulierid" integer DEFAULT NULL, "loadtypeid" integer DEFAULT NULL, "notes" text DEFAULT NULL, INOUT "salesorderloadid" integer DEFAULT NULL, "vehiclereg" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $6 IS NULL OR $6 = 0 THEN
+        INSERT INTO dbo."salesorderload" AS t ("drivername", "haulierbookingref", "haulierid", "loadtypeid", "notes", "vehiclereg") VALUES ($1, $2, $3, $4, $5, $7) RETURNING t."salesorderloadid" INTO "usp_savesalesorderload"."salesorderloadid";
+    ELSE
+        UPDATE dbo."salesorderload" AS t SET "drivername" = $1, "haulierbookingref" = $2, "haulierid" = $3, "loadtypeid" = $4, "notes" = $5, "vehiclereg" = $7 WHERE t."salesorderloadid" = $6;
+    END IF;
+END $$;
+
+-- Silos/SalesOrderLoad_Cancel
+CREATE FUNCTION dbo."usp_processsalesorderload_cancel"("salesorderloadid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLoad_Cancel', "usp_processsalesorderload_cancel"."salesorderloadid", '@SalesOrderLoadID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLoad_List
+CREATE TYPE dbo."usp_getsalesorderload_list_row" AS ("drivername" text, "filtersalesorderid" integer, "haulierbookingref" text, "haulierid" integer, "hauliername" text, "hauliertypeid" integer, "lastupdatedtext" text, "loadno" integer, "loadtypeid" integer, "loadtypename" text, "salesordercount" integer, "salesorderloadid" integer, "vehiclereg" text, "filterconsignmentclientid" integer, "salesorderloadstatusname" text, "trafficlightid" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "hauliertypename" text, "filtersalesorderloadstatusid" integer, "originatorclientnametext" text);
+CREATE FUNCTION dbo."usp_getsalesorderload_list"("filtersalesorderid" integer DEFAULT NULL, "haulierid" integer DEFAULT NULL, "hauliertypeid" integer DEFAULT NULL, "loadno" integer DEFAULT NULL, "loadtypeid" integer DEFAULT NULL, "filterconsignmentclientid" integer DEFAULT NULL, "filtersalesorderloadstatusid" integer DEFAULT NULL, "scheduleddeliverydatefrom" date DEFAULT NULL, "scheduleddeliverydateto" date DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderload_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."drivername",
+           t."filtersalesorderid",
+           t."haulierbookingref",
+           t."haulierid",
+           (SELECT x."hauliername" FROM dbo."haulier" x WHERE x."haulierid" = t."haulierid"),
+           t."hauliertypeid",
+           t."lastupdatedtext",
+           t."loadno",
+           t."loadtypeid",
+           (SELECT x."loadtypename" FROM dbo."loadtype" x WHERE x."loadtypeid" = t."loadtypeid"),
+           (SELECT count(*)::int FROM dbo."salesorder" x WHERE x."salesorderloadid" = t."salesorderloadid"),
+           t."salesorderloadid",
+           t."vehiclereg",
+           t."filterconsignmentclientid",
+           t."salesorderloadstatusname",
+           t."trafficlightid",
+           t."scheduledcollectiondate",
+           t."scheduleddeliverydate",
+           (SELECT x."hauliertypename" FROM dbo."hauliertype" x WHERE x."hauliertypeid" = t."hauliertypeid"),
+           t."filtersalesorderloadstatusid",
+           t."originatorclientnametext"
+    FROM dbo."salesorderload" t
+    WHERE ($2 IS NULL OR t."haulierid" = $2)
+      AND ($5 IS NULL OR t."loadtypeid" = $5)
+    ORDER BY t."salesorderloadid"
+$$;
+
+-- Silos/SalesOrderLoad_Search
+CREATE TYPE dbo."usp_getsalesorderload_search_row" AS ("haulierbookingref" text, "hauliername" text, "isactive" boolean, "loadno" integer, "loadtypename" text, "salesorderloadid" integer, "vehiclereg" text, "salesordercount" integer, "salesorderloadstatusname" text, "trafficlightid" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "originatorclientnametext" text);
+CREATE FUNCTION dbo."usp_getsalesorderload_search"("dbsearchtext" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderload_search_row" LANGUAGE sql STABLE AS $$
+    SELECT t."haulierbookingref",
+           (SELECT x."hauliername" FROM dbo."haulier" x WHERE x."haulierid" = t."haulierid"),
+           t."isactive",
+           t."loadno",
+           (SELECT x."loadtypename" FROM dbo."loadtype" x WHERE x."loadtypeid" = t."loadtypeid"),
+           t."salesorderloadid",
+           t."vehiclereg",
+           (SELECT count(*)::int FROM dbo."salesorder" x WHERE x."salesorderloadid" = t."salesorderloadid"),
+           t."salesorderloadstatusname",
+           t."trafficlightid",
+           t."scheduledcollectiondate",
+           t."scheduleddeliverydate",
+           t."originatorclientnametext"
+    FROM dbo."salesorderload" t
+    WHERE ($3 IS NULL OR t."salesorderloadid" = $3)
+    ORDER BY t."salesorderloadid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderLoadStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderLoadStatus
+CREATE TYPE dbo."usp_getsalesorderloadstatus_row" AS ("salesorderloadstatusid" integer, "salesorderloadstatusname" text);
+CREATE FUNCTION dbo."usp_getsalesorderloadstatus"()
+RETURNS SETOF dbo."usp_getsalesorderloadstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."salesorderloadstatusid",
+           t."salesorderloadstatusname"
+    FROM dbo."salesorderloadstatus" t
+    ORDER BY t."salesorderloadstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderMode
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderMode_Overnight
+CREATE FUNCTION dbo."usp_processsalesordermode_overnight"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderMode_Overnight', NULL, NULL);
+END $$;
+
+-- Silos/SalesOrderMode_Update
+CREATE FUNCTION dbo."usp_processsalesordermode_update"("isdisposalcheckinanddestroy" boolean DEFAULT NULL, "istriagecheckinandprocess" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "isnotcheckinphotoreq" boolean DEFAULT NULL, "isgasregulatorcheckin" boolean DEFAULT NULL, "deliverypalletstocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderMode_Update', NULL, '@IsDisposalCheckInAndDestroy=' || coalesce($1::text, 'NULL') || ', ' || '@IsTriageCheckInAndProcess=' || coalesce($2::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($3::text, 'NULL') || ', ' || '@IsNotCheckInPhotoReq=' || coalesce($4::text, 'NULL') || ', ' || '@IsGasRegulatorCheckIn=' || coalesce($5::text, 'NULL') || ', ' || '@DeliveryPalletStockLocationID=' || coalesce($6::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderStatus
+CREATE TYPE dbo."usp_getsalesorderstatus_row" AS ("salesorderstatusid" integer, "salesorderstatusname" text);
+CREATE FUNCTION dbo."usp_getsalesorderstatus"()
+RETURNS SETOF dbo."usp_getsalesorderstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."salesorderstatusid",
+           t."salesorderstatusname"
+    FROM dbo."salesorderstatus" t
+    ORDER BY t."salesorderstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderTransferLine
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderTransferLine
+CREATE FUNCTION dbo."usp_savesalesordertransferline"(INOUT "salesordertransferlineid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "suggestedownerclientid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."salesordertransferline" AS t ("servicecontractid", "suggestedownerclientid") VALUES ($2, $3) RETURNING t."salesordertransferlineid" INTO "usp_savesalesordertransferline"."salesordertransferlineid";
+    ELSE
+        UPDATE dbo."salesordertransferline" AS t SET "servicecontractid" = $2, "suggestedownerclientid" = $3 WHERE t."salesordertransferlineid" = $1;
+    END IF;
+END $$;
+
+-- Silos/SalesOrderTransferLine
+CREATE FUNCTION dbo."usp_deletesalesordertransferline"("salesordertransferlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."salesordertransferline" t WHERE t."salesordertransferlineid" = $1;
+END $$;
+
+-- Silos/SalesOrderTransferLine_Add
+CREATE FUNCTION dbo."usp_processsalesordertransferline_add"("salesorderid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."salesordertransferline" AS t ("salesorderid", "salesorderlineid") VALUES ($1, $2);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_Add', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderTransferLine_Add
+CREATE FUNCTION dbo."usp_processsalesordertransferline_commit"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_Commit', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderTransferLine_Add
+CREATE FUNCTION dbo."usp_processsalesordertransferline_delete"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."salesordertransferline" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_Delete', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderTransferLine_AddAllRepatriation
+CREATE FUNCTION dbo."usp_processsalesordertransferline_addallrepatriation"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."salesordertransferline" AS t ("assetmodelid", "assetserialno", "assettypeid", "currentsalesorderid", "currentservicecontractid", "filterassetstatusid", "locationid", "manufacturerid", "salesorderid", "ownerclientid", "consignmentclientid", "criticalfailurecategoryid") VALUES ($1, $2, $3, $4, $5, $6, $7, $8, $9, $11, $12, $13);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_AddAllRepatriation', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@CurrentSalesOrderID=' || coalesce($4::text, 'NULL') || ', ' || '@CurrentServiceContractID=' || coalesce($5::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($6::text, 'NULL') || ', ' || '@LocationID=' || coalesce($7::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($8::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($9::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($10::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($11::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($12::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($13::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderTransferLine_AddAllServiceContract
+CREATE FUNCTION dbo."usp_processsalesordertransferline_addallservicecontract"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."salesordertransferline" AS t ("assetmodelid", "assetserialno", "assettypeid", "consignmentclientid", "currentsalesorderid", "currentservicecontractid", "filterassetstatusid", "locationid", "manufacturerid", "salesorderid", "criticalfailurecategoryid") VALUES ($1, $2, $3, $4, $5, $6, $7, $8, $9, $10, $12);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_AddAllServiceContract', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($4::text, 'NULL') || ', ' || '@CurrentSalesOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@CurrentServiceContractID=' || coalesce($6::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($11::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($12::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderTransferLine_InvalidImport
+CREATE TYPE dbo."usp_getsalesordertransferline_invalidimport_row" AS ("assetserialno" text, "assettypename" text, "errormessage" text, "rowno" integer, "salesorderid" integer, "shorterrormessage" text, "importtransferorderlineid" integer, "servicecontractname" text);
+CREATE FUNCTION dbo."usp_getsalesordertransferline_invalidimport"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesordertransferline_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."errormessage",
+           t."rowno",
+           t."salesorderid",
+           t."shorterrormessage",
+           t."importtransferorderlineid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
+    FROM dbo."salesordertransferline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesordertransferlineid"
+$$;
+
+-- Silos/SalesOrderTransferLine_List
+CREATE TYPE dbo."usp_getsalesordertransferline_list_row" AS ("assettype" text, "breakdescription" text, "id" integer, "importid" integer, "linecreatedby" text, "linecreateddate" date, "linemodifiedby" text, "linemodifieddate" date, "newassetlifeenddate" date, "newassetowner" text, "newassetstocklocation" text, "newassetstocklocationcategory" text, "newservicecontract" text, "serialno" text, "systemstatus" text, "canblankbreakdescription" boolean, "canblanknewassetlifeenddate" boolean, "canblanknewassetowner" boolean, "canblanknewassetstocklocation" boolean, "canblanknewassetstocklocationcategory" boolean, "canblanknewservicecontract" boolean, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "manufacturername" text, "ownerclientname" text, "salesorderid" integer, "salesorderno" integer, "salesordertransferlineid" integer, "servicecontractid" integer, "transferfromsalesorderlineid" integer, "assettypeid" integer, "assetid" integer, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "hastransfertoservicecontract" boolean, "assetmodelid" integer, "suggestedownerclientid" integer, "stocklayerstocklocationfullname" text, "suggestedownerclientname" text, "transfertoservicecontractname" text);
+CREATE FUNCTION dbo."usp_getsalesordertransferline_list"("salesorderid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesordertransferline_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettype",
+           t."breakdescription",
+           t."id",
+           t."importid",
+           t."linecreatedby",
+           t."linecreateddate",
+           t."linemodifiedby",
+           t."linemodifieddate",
+           t."newassetlifeenddate",
+           t."newassetowner",
+           t."newassetstocklocation",
+           t."newassetstocklocationcategory",
+           t."newservicecontract",
+           t."serialno",
+           t."systemstatus",
+           t."canblankbreakdescription",
+           t."canblanknewassetlifeenddate",
+           t."canblanknewassetowner",
+           t."canblanknewassetstocklocation",
+           t."canblanknewassetstocklocationcategory",
+           t."canblanknewservicecontract",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           t."assetstatusname",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."salesorderid",
+           t."salesorderno",
+           t."salesordertransferlineid",
+           t."servicecontractid",
+           t."transferfromsalesorderlineid",
+           t."assettypeid",
+           t."assetid",
+           t."currentsalesorderid",
+           t."currentservicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."currentservicecontractid"),
+           t."hastransfertoservicecontract",
+           t."assetmodelid",
+           t."suggestedownerclientid",
+           t."stocklayerstocklocationfullname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid"),
+           t."transfertoservicecontractname"
+    FROM dbo."salesordertransferline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+    ORDER BY t."salesordertransferlineid"
+$$;
+
+-- Silos/SalesOrderTransferLine_ServiceContractID
+CREATE FUNCTION dbo."usp_processsalesordertransferline_servicecontractid"("salesorderid" integer DEFAULT NULL, INOUT "salesordertransferlinecount" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_ServiceContractID', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderTransferLineCount=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderTransferLine_ValidImport
+CREATE FUNCTION dbo."usp_getsalesordertransferline_validimport"()
+RETURNS SETOF dbo."salesordertransferline" LANGUAGE sql STABLE AS $$
+    SELECT t.* FROM dbo."salesordertransferline" t
+    ORDER BY t."salesordertransferlineid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderTransferLineImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderTransferLineImport_Delete
+CREATE FUNCTION dbo."usp_processsalesordertransferlineimport_delete"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."salesordertransferlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLineImport_Delete', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderTransferLineImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processsalesordertransferlineimport_deleteinvalid"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."salesordertransferlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLineImport_DeleteInvalid', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderTransferLineImport_Validate
+CREATE FUNCTION dbo."usp_processsalesordertransferlineimport_validate"("salesorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLineImport_Validate', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SalesOrderType
+CREATE TYPE dbo."usp_getsalesordertype_row" AS ("salesordertypeid" integer, "salesordertypename" text, "isincoming" boolean, "istransfer" boolean, "isrepatriationtransfer" boolean, "isuseroption" boolean, "assetserialno" text, "assettypename" text, "rowno" integer, "salesorderid" integer, "importtransferorderlineid" integer, "servicecontractname" text);
+CREATE FUNCTION dbo."usp_getsalesordertype"("salesordertypeid" integer DEFAULT NULL, "isuseroption" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesordertype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."salesordertypeid",
+           t."salesordertypename",
+           t."isincoming",
+           t."istransfer",
+           t."isrepatriationtransfer",
+           t."isuseroption",
+           t."assetserialno",
+           t."assettypename",
+           t."rowno",
+           t."salesorderid",
+           t."importtransferorderlineid",
+           t."servicecontractname"
+    FROM dbo."salesordertype" t
+    WHERE ($1 IS NULL OR t."salesordertypeid" = $1)
+    ORDER BY t."salesordertypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServerEdition
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServerEdition
+CREATE TYPE dbo."usp_system_getserveredition_row" AS ("serveredition" text);
+CREATE FUNCTION dbo."usp_system_getserveredition"()
+RETURNS SETOF dbo."usp_system_getserveredition_row" LANGUAGE sql STABLE AS $$
+    SELECT t."serveredition"
+    FROM dbo."serveredition" t
+    ORDER BY t."servereditionid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServiceContract
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServiceContract
+CREATE TYPE dbo."usp_getservicecontract_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "isactive" boolean, "notes" text, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "serviceitemcount" integer, "servicecontractfullname" text, "clientname" text, "istriagerefurbishment" boolean, "ismoduleserialnoreq" boolean, "hasmoduleserialno" boolean, "isconfirmed" boolean, "confirmedtext" text, "servicecontractstatusname" text, "trafficlightid" integer, "ispending" boolean, "salesorderlinecount" integer, "hassalesorderline" boolean, "isdefault" boolean, "isdisposal" boolean, "isautodestructionapprovedoncheckin" boolean, "storeafterdays" integer, "ismanufacturerserialnoreq" boolean, "servicecontractref" text, "isassetmodelreq" boolean, "hasprocessedassetserviceitem" boolean, "hasservicecontractassignment" boolean, "ischeckinphotoreq" boolean, "isassettypecheckinphotoreq" boolean, "isbadgeclientreq" boolean, "islabelclientreq" boolean, "isquarantine" boolean, "isstorage" boolean, "hasservicecontractitemimport" boolean, "servicecontractitemimport_invalidcount" integer, "servicecontractitemimport_validcount" integer, "hasinvalidimport" boolean, "hasnoservicecontractitemimport" boolean, "hasvalidimport" boolean, "servicecontractfilecount" integer, "hasservicecontractitemimport_remove" boolean, "servicecontractassignmentcount" integer, "ismanufacturerreq" boolean, "ismanufactureyearreq" boolean, "hasservicecontractitem" boolean, "servicecontractitemactivecount" integer, "servicecontractmodelcount" integer, "servicecontractmodelgroupcount" integer, "isallassetmodel" boolean, "isdestructionapprovalduringprocessing" boolean, "isrepatriation" boolean, "isautodestructionapprovedonrepatallownerexpired" boolean, "iscannibaliseparts" boolean, "isinservicetesting" boolean, "issimrecoveryatdestruction" boolean, "isrhd" boolean, "hassim" boolean, "isusecase4" boolean, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getservicecontract"("servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontract_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientid",
+           t."isactive",
+           t."notes",
+           t."servicecontractid",
+           t."servicecontractname",
+           t."servicetypeid",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           (SELECT count(*)::int FROM dbo."serviceitem" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."servicecontractfullname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."istriagerefurbishment",
+           t."ismoduleserialnoreq",
+           t."hasmoduleserialno",
+           t."isconfirmed",
+           t."confirmedtext",
+           t."servicecontractstatusname",
+           t."trafficlightid",
+           t."ispending",
+           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."hassalesorderline",
+           t."isdefault",
+           t."isdisposal",
+           t."isautodestructionapprovedoncheckin",
+           t."storeafterdays",
+           t."ismanufacturerserialnoreq",
+           t."servicecontractref",
+           t."isassetmodelreq",
+           t."hasprocessedassetserviceitem",
+           t."hasservicecontractassignment",
+           t."ischeckinphotoreq",
+           t."isassettypecheckinphotoreq",
+           t."isbadgeclientreq",
+           t."islabelclientreq",
+           t."isquarantine",
+           t."isstorage",
+           t."hasservicecontractitemimport",
+           t."servicecontractitemimport_invalidcount",
+           t."servicecontractitemimport_validcount",
+           t."hasinvalidimport",
+           t."hasnoservicecontractitemimport",
+           t."hasvalidimport",
+           (SELECT count(*)::int FROM dbo."servicecontractfile" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."hasservicecontractitemimport_remove",
+           (SELECT count(*)::int FROM dbo."servicecontractassignment" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."ismanufacturerreq",
+           t."ismanufactureyearreq",
+           t."hasservicecontractitem",
+           t."servicecontractitemactivecount",
+           (SELECT count(*)::int FROM dbo."servicecontractmodel" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."servicecontractmodelgroupcount",
+           t."isallassetmodel",
+           t."isdestructionapprovalduringprocessing",
+           t."isrepatriation",
+           t."isautodestructionapprovedonrepatallownerexpired",
+           t."iscannibaliseparts",
+           t."isinservicetesting",
+           t."issimrecoveryatdestruction",
+           t."isrhd",
+           t."hassim",
+           t."isusecase4",
+           t."isgasregulator"
+    FROM dbo."servicecontract" t
+    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
+    ORDER BY t."servicecontractid"
+$$;
+
+-- Silos/ServiceContract
+CREATE FUNCTION dbo."usp_saveservicecontract"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "notes" text DEFAULT NULL, INOUT "servicecontractid" integer DEFAULT NULL, "servicecontractname" text DEFAULT NULL, "servicetypeid" integer DEFAULT NULL, "isdefault" boolean DEFAULT NULL, "storeafterdays" integer DEFAULT NULL, "isallassetmodel" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $5 IS NULL OR $5 = 0 THEN
+        INSERT INTO dbo."servicecontract" AS t ("assettypeid", "clientid", "isactive", "notes", "servicecontractname", "servicetypeid", "isdefault", "storeafterdays", "isallassetmodel") VALUES ($1, $2, coalesce($3, false), $4, $6, $7, coalesce($8, false), $9, coalesce($10, false)) RETURNING t."servicecontractid" INTO "usp_saveservicecontract"."servicecontractid";
+    ELSE
+        UPDATE dbo."servicecontract" AS t SET "assettypeid" = $1, "clientid" = $2, "isactive" = coalesce($3, false), "notes" = $4, "servicecontractname" = $6, "servicetypeid" = $7, "isdefault" = coalesce($8, false), "storeafterdays" = $9, "isallassetmodel" = coalesce($10, false) WHERE t."servicecontractid" = $5;
+    END IF;
+END $$;
+
+-- Silos/ServiceContract
+CREATE FUNCTION dbo."usp_deleteservicecontract"("servicecontractid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."servicecontract" t WHERE t."servicecontractid" = $1;
+END $$;
+
+-- Silos/ServiceContract_BySalesOrderID
+CREATE TYPE dbo."usp_getservicecontract_bysalesorderid_row" AS ("assettypeid" integer, "salesorderid" integer, "servicecontractid" integer, "servicecontractname" text, "assetmodelid" integer);
+CREATE FUNCTION dbo."usp_getservicecontract_bysalesorderid"("assettypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontract_bysalesorderid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           t."salesorderid",
+           t."servicecontractid",
+           t."servicecontractname",
+           t."assetmodelid"
+    FROM dbo."servicecontract" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+    ORDER BY t."servicecontractid"
+$$;
+
+-- Silos/ServiceContract_CheckIn
+CREATE FUNCTION dbo."usp_saveservicecontract_checkin"(INOUT "servicecontractid" integer DEFAULT NULL, "isassetmodelreq" boolean DEFAULT NULL, "isbadgeclientreq" boolean DEFAULT NULL, "islabelclientreq" boolean DEFAULT NULL, "ismanufacturerserialnoreq" boolean DEFAULT NULL, "ismoduleserialnoreq" boolean DEFAULT NULL, "isautodestructionapprovedoncheckin" boolean DEFAULT NULL, "ischeckinphotoreq" boolean DEFAULT NULL, "ismanufacturerreq" boolean DEFAULT NULL, "ismanufactureyearreq" boolean DEFAULT NULL, "isdestructionapprovalduringprocessing" boolean DEFAULT NULL, "isautodestructionapprovedonrepatallownerexpired" boolean DEFAULT NULL, "iscannibaliseparts" boolean DEFAULT NULL, "isinservicetesting" boolean DEFAULT NULL, "isrhd" boolean DEFAULT NULL, "issimrecoveryatdestruction" boolean DEFAULT NULL, "isusecase4" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."servicecontract" AS t ("isassetmodelreq", "isbadgeclientreq", "islabelclientreq", "ismanufacturerserialnoreq", "ismoduleserialnoreq", "isautodestructionapprovedoncheckin", "ischeckinphotoreq", "ismanufacturerreq", "ismanufactureyearreq", "isdestructionapprovalduringprocessing", "isautodestructionapprovedonrepatallownerexpired", "iscannibaliseparts", "isinservicetesting", "isrhd", "issimrecoveryatdestruction", "isusecase4") VALUES (coalesce($2, false), coalesce($3, false), coalesce($4, false), coalesce($5, false), coalesce($6, false), coalesce($7, false), coalesce($8, false), coalesce($9, false), coalesce($10, false), coalesce($11, false), coalesce($12, false), coalesce($13, false), coalesce($14, false), coalesce($15, false), coalesce($16, false), coalesce($17, false)) RETURNING t."servicecontractid" INTO "usp_saveservicecontract_checkin"."servicecontractid";
+    ELSE
+        UPDATE dbo."servicecontract" AS t SET "isassetmodelreq" = coalesce($2, false), "isbadgeclientreq" = coalesce($3, false), "islabelclientreq" = coalesce($4, false), "ismanufacturerserialnoreq" = coalesce($5, false), "ismoduleserialnoreq" = coalesce($6, false), "isautodestructionapprovedoncheckin" = coalesce($7, false), "ischeckinphotoreq" = coalesce($8, false), "ismanufacturerreq" = coalesce($9, false), "ismanufactureyearreq" = coalesce($10, false), "isdestructionapprovalduringprocessing" = coalesce($11, false), "isautodestructionapprovedonrepatallownerexpired" = coalesce($12, false), "iscannibaliseparts" = coalesce($13, false), "isinservicetesting" = coalesce($14, false), "isrhd" = coalesce($15, false), "issimrecoveryatdestruction" = coalesce($16, false), "isusecase4" = coalesce($17, false) WHERE t."servicecontractid" = $1;
+    END IF;
+END $$;
+
+-- Silos/ServiceContract_Confirm
+CREATE FUNCTION dbo."usp_processservicecontract_confirm"("servicecontractid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContract_Confirm', "usp_processservicecontract_confirm"."servicecontractid", '@ServiceContractID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/ServiceContract_List
+CREATE TYPE dbo."usp_getservicecontract_list_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "isactive" boolean, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "clientname" text, "trafficlightid" integer, "serviceitemcount" integer, "servicecontractstatusname" text, "isdefault" boolean, "servicecontractref" text, "storeafterdays" integer, "servicecontractassignmentcount" integer, "servicecontractitemactivecount" integer);
+CREATE FUNCTION dbo."usp_getservicecontract_list"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "servicetypeid" integer DEFAULT NULL, "isdefault" boolean DEFAULT NULL, "dbsearchtext" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontract_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."clientid",
+           t."isactive",
+           t."servicecontractid",
+           t."servicecontractname",
+           t."servicetypeid",
+           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."trafficlightid",
+           (SELECT count(*)::int FROM dbo."serviceitem" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."servicecontractstatusname",
+           t."isdefault",
+           t."servicecontractref",
+           t."storeafterdays",
+           (SELECT count(*)::int FROM dbo."servicecontractassignment" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."servicecontractitemactivecount"
+    FROM dbo."servicecontract" t
+    WHERE ($1 IS NULL OR t."assettypeid" = $1)
+      AND ($2 IS NULL OR t."clientid" = $2)
+      AND (NOT coalesce($3, false) OR t."isactive")
+      AND ($4 IS NULL OR t."servicetypeid" = $4)
+      AND (NOT coalesce($5, false) OR t."isdefault")
+    ORDER BY t."servicecontractid"
+$$;
+
+-- Silos/ServiceContract_SimpleList
+CREATE TYPE dbo."usp_getservicecontract_simplelist_row" AS ("servicecontractid" integer, "clientid" integer, "assettypeid" integer, "servicecontractfullname" text, "servicetypeid" integer, "consignmentclientid" integer, "servicecontractname" text, "servicecontractnamewithdefault" text, "isactive" boolean, "isnotquarantine" boolean, "isnotrepatriation" boolean, "isconfirmed" boolean);
+CREATE FUNCTION dbo."usp_getservicecontract_simplelist"("clientid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "servicetypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "isnotquarantine" boolean DEFAULT NULL, "isnotrepatriation" boolean DEFAULT NULL, "isconfirmed" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontract_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."servicecontractid",
+           t."clientid",
+           t."assettypeid",
+           t."servicecontractfullname",
+           t."servicetypeid",
+           t."consignmentclientid",
+           t."servicecontractname",
+           t."servicecontractnamewithdefault",
+           t."isactive",
+           t."isnotquarantine",
+           t."isnotrepatriation",
+           t."isconfirmed"
+    FROM dbo."servicecontract" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."servicetypeid" = $3)
+      AND (NOT coalesce($5, false) OR t."isactive")
+    ORDER BY t."servicecontractid"
+$$;
+
+-- Silos/ServiceContract_UpdateAssetType
+CREATE FUNCTION dbo."usp_processservicecontract_updateassettype"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContract_UpdateAssetType', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServiceContractAssignment
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServiceContractAssignment
+CREATE TYPE dbo."usp_getservicecontractassignment_row" AS ("assetmodelid" integer, "assettypeid" integer, "clientid" integer, "isinclunknownmanufactureyear" boolean, "manufacturerid" integer, "manufactureyearfrom" integer, "manufactureyearto" integer, "modelgroupid" integer, "servicecontractassignmentid" integer, "servicecontractid" integer, "servicecontractname" text);
+CREATE FUNCTION dbo."usp_getservicecontractassignment"("servicecontractassignmentid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontractassignment_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."assettypeid",
+           t."clientid",
+           t."isinclunknownmanufactureyear",
+           t."manufacturerid",
+           t."manufactureyearfrom",
+           t."manufactureyearto",
+           t."modelgroupid",
+           t."servicecontractassignmentid",
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
+    FROM dbo."servicecontractassignment" t
+    WHERE ($1 IS NULL OR t."servicecontractassignmentid" = $1)
+    ORDER BY t."servicecontractassignmentid"
+$$;
+
+-- Silos/ServiceContractAssignment
+CREATE FUNCTION dbo."usp_saveservicecontractassignment"("manufacturerid" integer DEFAULT NULL, INOUT "servicecontractassignmentid" integer DEFAULT NULL, "manufactureyearfrom" integer DEFAULT NULL, "manufactureyearto" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "isinclunknownmanufactureyear" boolean DEFAULT NULL, "assetmodelid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."servicecontractassignment" AS t ("manufacturerid", "manufactureyearfrom", "manufactureyearto", "modelgroupid", "servicecontractid", "isinclunknownmanufactureyear", "assetmodelid") VALUES ($1, $3, $4, $5, $6, coalesce($7, false), $8) RETURNING t."servicecontractassignmentid" INTO "usp_saveservicecontractassignment"."servicecontractassignmentid";
+    ELSE
+        UPDATE dbo."servicecontractassignment" AS t SET "manufacturerid" = $1, "manufactureyearfrom" = $3, "manufactureyearto" = $4, "modelgroupid" = $5, "servicecontractid" = $6, "isinclunknownmanufactureyear" = coalesce($7, false), "assetmodelid" = $8 WHERE t."servicecontractassignmentid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ServiceContractAssignment
+CREATE FUNCTION dbo."usp_deleteservicecontractassignment"("servicecontractassignmentid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."servicecontractassignment" t WHERE t."servicecontractassignmentid" = $1;
+END $$;
+
+-- Silos/ServiceContractAssignment_List
+CREATE TYPE dbo."usp_getservicecontractassignment_list_row" AS ("servicecontractid" integer, "assettypeid" integer, "clientid" integer, "manufacturerid" integer, "servicecontractassignmentid" integer, "manufactureyearfrom" integer, "manufactureyearto" integer, "modelgroupid" integer, "isinclunknownmanufactureyear" boolean, "assetmodelid" integer, "assetmodelname" text, "modelgroupname" text, "servicecontractname" text, "manufacturername" text);
+CREATE FUNCTION dbo."usp_getservicecontractassignment_list"("servicecontractid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontractassignment_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."servicecontractid",
+           t."assettypeid",
+           t."clientid",
+           t."manufacturerid",
+           t."servicecontractassignmentid",
+           t."manufactureyearfrom",
+           t."manufactureyearto",
+           t."modelgroupid",
+           t."isinclunknownmanufactureyear",
+           t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid")
+    FROM dbo."servicecontractassignment" t
+    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
+      AND ($4 IS NULL OR t."manufacturerid" = $4)
+      AND ($5 IS NULL OR t."modelgroupid" = $5)
+      AND ($6 IS NULL OR t."assetmodelid" = $6)
+    ORDER BY t."servicecontractassignmentid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServiceContractFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServiceContractFile
+CREATE TYPE dbo."usp_getservicecontractfile_row" AS ("filerefid" integer, "lastupdatedtext" text, "servicecontractfileid" integer, "servicecontractid" integer, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getservicecontractfile"("servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontractfile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."filerefid",
+           t."lastupdatedtext",
+           t."servicecontractfileid",
+           t."servicecontractid",
+           t."filereffullname"
+    FROM dbo."servicecontractfile" t
+    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
+    ORDER BY t."servicecontractfileid"
+$$;
+
+-- Silos/ServiceContractFile
+CREATE FUNCTION dbo."usp_saveservicecontractfile"("filerefid" integer DEFAULT NULL, INOUT "servicecontractfileid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."servicecontractfile" AS t ("filerefid", "servicecontractid") VALUES ($1, $3) RETURNING t."servicecontractfileid" INTO "usp_saveservicecontractfile"."servicecontractfileid";
+    ELSE
+        UPDATE dbo."servicecontractfile" AS t SET "filerefid" = $1, "servicecontractid" = $3 WHERE t."servicecontractfileid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ServiceContractFile
+CREATE FUNCTION dbo."usp_deleteservicecontractfile"("servicecontractfileid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."servicecontractfile" t WHERE t."servicecontractfileid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServiceContractItemImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServiceContractItemImport_Delete
+CREATE FUNCTION dbo."usp_processservicecontractitemimport_delete"("servicecontractid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."servicecontractitemimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."servicecontractid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItemImport_Delete', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ServiceContractItemImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processservicecontractitemimport_deleteinvalid"("servicecontractid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."servicecontractitemimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."servicecontractid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItemImport_DeleteInvalid', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/ServiceContractItemImport_Validate
+CREATE FUNCTION dbo."usp_processservicecontractitemimport_validate"("servicecontractid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItemImport_Validate', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServiceContractItem
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServiceContractItem_Commit
+CREATE FUNCTION dbo."usp_processservicecontractitem_commit"("isremove" boolean DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItem_Commit', NULL, '@IsRemove=' || coalesce($1::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/ServiceContractItem_InvalidImport
+CREATE TYPE dbo."usp_getservicecontractitem_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "importitemid" integer, "rowno" integer, "servicecontractid" integer, "shorterrormessage" text, "assettypename" text);
+CREATE FUNCTION dbo."usp_getservicecontractitem_invalidimport"("servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontractitem_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."errormessage",
+           t."importitemid",
+           t."rowno",
+           t."servicecontractid",
+           t."shorterrormessage",
+           t."assettypename"
+    FROM dbo."servicecontractitem" t
+    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
+    ORDER BY t."servicecontractitemid"
+$$;
+
+-- Silos/ServiceContractItem_List
+CREATE TYPE dbo."usp_getservicecontractitem_list_row" AS ("assetserialno" text, "servicecontractid" integer, "servicecontractitemid" integer, "addedtext" text, "removedtext" text, "isactive" boolean, "isnotactive" boolean, "assettypename" text);
+CREATE FUNCTION dbo."usp_getservicecontractitem_list"("servicecontractid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "isnotactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontractitem_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."servicecontractid",
+           t."servicecontractitemid",
+           t."addedtext",
+           t."removedtext",
+           t."isactive",
+           t."isnotactive",
+           t."assettypename"
+    FROM dbo."servicecontractitem" t
+    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
+    ORDER BY t."servicecontractitemid"
+$$;
+
+-- Silos/ServiceContractItem_ValidImport
+CREATE TYPE dbo."usp_getservicecontractitem_validimport_row" AS ("assetserialno" text, "importitemid" integer, "rowno" integer, "servicecontractid" integer, "assettypename" text);
+CREATE FUNCTION dbo."usp_getservicecontractitem_validimport"("servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontractitem_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."importitemid",
+           t."rowno",
+           t."servicecontractid",
+           t."assettypename"
+    FROM dbo."servicecontractitem" t
+    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
+    ORDER BY t."servicecontractitemid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServiceContractModel
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServiceContractModel
+CREATE TYPE dbo."usp_getservicecontractmodel_row" AS ("assetmodelid" integer, "assetmodelname" text, "servicecontractid" integer, "servicecontractmodelid" integer);
+CREATE FUNCTION dbo."usp_getservicecontractmodel"("servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicecontractmodel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."servicecontractid",
+           t."servicecontractmodelid"
+    FROM dbo."servicecontractmodel" t
+    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
+    ORDER BY t."servicecontractmodelid"
+$$;
+
+-- Silos/ServiceContractModel
+CREATE FUNCTION dbo."usp_saveservicecontractmodel"("assetmodelid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, INOUT "servicecontractmodelid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."servicecontractmodel" AS t ("assetmodelid", "servicecontractid") VALUES ($1, $2) RETURNING t."servicecontractmodelid" INTO "usp_saveservicecontractmodel"."servicecontractmodelid";
+    ELSE
+        UPDATE dbo."servicecontractmodel" AS t SET "assetmodelid" = $1, "servicecontractid" = $2 WHERE t."servicecontractmodelid" = $3;
+    END IF;
+END $$;
+
+-- Silos/ServiceContractModel
+CREATE FUNCTION dbo."usp_deleteservicecontractmodel"("servicecontractmodelid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."servicecontractmodel" t WHERE t."servicecontractmodelid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServiceItem
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServiceItem
+CREATE FUNCTION dbo."usp_getserviceitem"()
+RETURNS SETOF dbo."serviceitem" LANGUAGE sql STABLE AS $$
+    SELECT t.* FROM dbo."serviceitem" t
+    ORDER BY t."serviceitemid"
+$$;
+
+-- Silos/ServiceItem
+CREATE FUNCTION dbo."usp_saveserviceitem"("servicecontractid" integer DEFAULT NULL, INOUT "serviceitemid" integer DEFAULT NULL, "serviceitemname" text DEFAULT NULL, "serviceitemtypeid" integer DEFAULT NULL, "hassoftwarecode" boolean DEFAULT NULL, "isautodestructionapprovedoncriticalfail" boolean DEFAULT NULL, "istestresultdiff" boolean DEFAULT NULL, "maxtestresultdiff" numeric DEFAULT NULL, "mintestresultdiff" numeric DEFAULT NULL, "isactive" boolean DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."serviceitem" AS t ("servicecontractid", "serviceitemname", "serviceitemtypeid", "hassoftwarecode", "isautodestructionapprovedoncriticalfail", "istestresultdiff", "maxtestresultdiff", "mintestresultdiff", "isactive", "invoicelinetypeid") VALUES ($1, $3, $4, coalesce($5, false), coalesce($6, false), coalesce($7, false), $8, $9, coalesce($10, false), $11) RETURNING t."serviceitemid" INTO "usp_saveserviceitem"."serviceitemid";
+    ELSE
+        UPDATE dbo."serviceitem" AS t SET "servicecontractid" = $1, "serviceitemname" = $3, "serviceitemtypeid" = $4, "hassoftwarecode" = coalesce($5, false), "isautodestructionapprovedoncriticalfail" = coalesce($6, false), "istestresultdiff" = coalesce($7, false), "maxtestresultdiff" = $8, "mintestresultdiff" = $9, "isactive" = coalesce($10, false), "invoicelinetypeid" = $11 WHERE t."serviceitemid" = $2;
+    END IF;
+END $$;
+
+-- Silos/ServiceItem
+CREATE FUNCTION dbo."usp_deleteserviceitem"("serviceitemid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."serviceitem" t WHERE t."serviceitemid" = $1;
+END $$;
+
+-- Silos/ServiceItem_Copy
+CREATE FUNCTION dbo."usp_processserviceitem_copy"(INOUT "servicecontractid" integer DEFAULT NULL, "fromservicecontractid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceItem_Copy', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL') || ', ' || '@FromServiceContractID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/ServiceItem_List
+CREATE TYPE dbo."usp_getserviceitem_list_row" AS ("servicecontractid" integer, "serviceitemid" integer, "serviceitemname" text, "serviceitemtypeid" integer, "serviceitemtypename" text, "sortorder" integer, "hassoftwarecode" boolean, "isautodestructionapprovedoncriticalfail" boolean, "istestresultdiff" boolean, "maxtestresultdiff" numeric, "mintestresultdiff" numeric, "isactive" boolean, "invoicelinetypename" text);
+CREATE FUNCTION dbo."usp_getserviceitem_list"("servicecontractid" integer DEFAULT NULL, "serviceitemtypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getserviceitem_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."servicecontractid",
+           t."serviceitemid",
+           t."serviceitemname",
+           t."serviceitemtypeid",
+           (SELECT x."serviceitemtypename" FROM dbo."serviceitemtype" x WHERE x."serviceitemtypeid" = t."serviceitemtypeid"),
+           t."sortorder",
+           t."hassoftwarecode",
+           t."isautodestructionapprovedoncriticalfail",
+           t."istestresultdiff",
+           t."maxtestresultdiff",
+           t."mintestresultdiff",
+           t."isactive",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid")
+    FROM dbo."serviceitem" t
+    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
+      AND ($2 IS NULL OR t."serviceitemtypeid" = $2)
+      AND (NOT coalesce($3, false) OR t."isactive")
+    ORDER BY t."serviceitemid"
+$$;
+
+-- Silos/ServiceItem_SortOrder
+CREATE FUNCTION dbo."usp_saveserviceitem_sortorder"(INOUT "serviceitemid" integer DEFAULT NULL, "sortorder" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."serviceitem" AS t ("sortorder") VALUES ($2) RETURNING t."serviceitemid" INTO "usp_saveserviceitem_sortorder"."serviceitemid";
+    ELSE
+        UPDATE dbo."serviceitem" AS t SET "sortorder" = $2 WHERE t."serviceitemid" = $1;
+    END IF;
+END $$;
+
+-- Silos/ServiceItem_SortOrder
+CREATE FUNCTION dbo."usp_processserviceitem_sortorder"("servicecontractid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceItem_SortOrder', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServiceItemFailureCategory
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServiceItemFailureCategory
+CREATE TYPE dbo."usp_getserviceitemfailurecategory_row" AS ("failurecategoryid" integer, "failuretypeid" integer, "isrepairable" boolean, "iswarranty" boolean, "serviceitemfailurecategoryid" integer, "serviceitemid" integer, "warrantyyear" integer, "serviceitemtypeid" integer, "serviceitemfullname" text, "hasprocessedassetserviceitem" boolean, "isactive" boolean, "servicecontractid" integer, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean, "isphotoreqonnonrepairablefailure" boolean);
+CREATE FUNCTION dbo."usp_getserviceitemfailurecategory"("serviceitemfailurecategoryid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getserviceitemfailurecategory_row" LANGUAGE sql STABLE AS $$
+    SELECT t."failurecategoryid",
+           t."failuretypeid",
+           t."isrepairable",
+           t."iswarranty",
+           t."serviceitemfailurecategoryid",
+           t."serviceitemid",
+           t."warrantyyear",
+           t."serviceitemtypeid",
+           t."serviceitemfullname",
+           t."hasprocessedassetserviceitem",
+           t."isactive",
+           t."servicecontractid",
+           t."isinvoiceasmajorrepair",
+           t."isinvoiceaspaintrepairboss",
+           t."isinvoiceaspaintrepaircannister",
+           t."isphotoreqonnonrepairablefailure"
+    FROM dbo."serviceitemfailurecategory" t
+    WHERE ($1 IS NULL OR t."serviceitemfailurecategoryid" = $1)
+    ORDER BY t."serviceitemfailurecategoryid"
+$$;
+
+-- Silos/ServiceItemFailureCategory
+CREATE FUNCTION dbo."usp_saveserviceitemfailurecategory"("failurecategoryid" integer DEFAULT NULL, "failuretypeid" integer DEFAULT NULL, "isrepairable" boolean DEFAULT NULL, "iswarranty" boolean DEFAULT NULL, INOUT "serviceitemfailurecategoryid" integer DEFAULT NULL, "serviceitemid" integer DEFAULT NULL, "warrantyyear" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "isphotoreqonnonrepairablefailure" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $5 IS NULL OR $5 = 0 THEN
+        INSERT INTO dbo."serviceitemfailurecategory" AS t ("failurecategoryid", "failuretypeid", "isrepairable", "iswarranty", "serviceitemid", "warrantyyear", "isactive", "isphotoreqonnonrepairablefailure") VALUES ($1, $2, coalesce($3, false), coalesce($4, false), $6, $7, coalesce($8, false), coalesce($9, false)) RETURNING t."serviceitemfailurecategoryid" INTO "usp_saveserviceitemfailurecategory"."serviceitemfailurecategoryid";
+    ELSE
+        UPDATE dbo."serviceitemfailurecategory" AS t SET "failurecategoryid" = $1, "failuretypeid" = $2, "isrepairable" = coalesce($3, false), "iswarranty" = coalesce($4, false), "serviceitemid" = $6, "warrantyyear" = $7, "isactive" = coalesce($8, false), "isphotoreqonnonrepairablefailure" = coalesce($9, false) WHERE t."serviceitemfailurecategoryid" = $5;
+    END IF;
+END $$;
+
+-- Silos/ServiceItemFailureCategory
+CREATE FUNCTION dbo."usp_deleteserviceitemfailurecategory"("serviceitemfailurecategoryid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."serviceitemfailurecategory" t WHERE t."serviceitemfailurecategoryid" = $1;
+END $$;
+
+-- Silos/ServiceItemFailureCategory_List
+CREATE TYPE dbo."usp_getserviceitemfailurecategory_list_row" AS ("autodestructionapprovedoncriticalfailreporttext" text, "failurecategoryname" text, "failurecode" text, "failuretypename" text, "isactive" boolean, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean, "isphotoreqonnonrepairablefailure" boolean, "isrepairable" boolean, "iswarranty" boolean, "maxtestresultdiff" numeric, "mintestresultdiff" numeric, "servicecontractid" integer, "serviceitemfailurecategoryid" integer, "serviceitemid" integer, "serviceitemreporttext" text, "softwarecodereporttext" text, "trafficlightid" integer, "warrantyyear" integer);
+CREATE FUNCTION dbo."usp_getserviceitemfailurecategory_list"("servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getserviceitemfailurecategory_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."autodestructionapprovedoncriticalfailreporttext",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."failurecategoryid"),
+           t."failurecode",
+           (SELECT x."failuretypename" FROM dbo."failuretype" x WHERE x."failuretypeid" = t."failuretypeid"),
+           t."isactive",
+           t."isinvoiceasmajorrepair",
+           t."isinvoiceaspaintrepairboss",
+           t."isinvoiceaspaintrepaircannister",
+           t."isphotoreqonnonrepairablefailure",
+           t."isrepairable",
+           t."iswarranty",
+           t."maxtestresultdiff",
+           t."mintestresultdiff",
+           t."servicecontractid",
+           t."serviceitemfailurecategoryid",
+           t."serviceitemid",
+           t."serviceitemreporttext",
+           t."softwarecodereporttext",
+           t."trafficlightid",
+           t."warrantyyear"
+    FROM dbo."serviceitemfailurecategory" t
+    ORDER BY t."serviceitemfailurecategoryid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServiceItemType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServiceItemType
+CREATE TYPE dbo."usp_getserviceitemtype_row" AS ("canhavesoftwarecode" boolean, "canhavetestresultdiff" boolean, "iscleaningcheck" boolean, "isfunctionaltest" boolean, "serviceitemtypeid" integer, "serviceitemtypename" text);
+CREATE FUNCTION dbo."usp_getserviceitemtype"("serviceitemtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getserviceitemtype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."canhavesoftwarecode",
+           t."canhavetestresultdiff",
+           t."iscleaningcheck",
+           t."isfunctionaltest",
+           t."serviceitemtypeid",
+           t."serviceitemtypename"
+    FROM dbo."serviceitemtype" t
+    WHERE ($1 IS NULL OR t."serviceitemtypeid" = $1)
+    ORDER BY t."serviceitemtypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ServiceType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/ServiceType
+CREATE TYPE dbo."usp_getservicetype_row" AS ("servicetypeid" integer, "servicetypename" text, "isstorage" boolean, "isquarantine" boolean);
+CREATE FUNCTION dbo."usp_getservicetype"("servicetypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getservicetype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."servicetypeid",
+           t."servicetypename",
+           t."isstorage",
+           t."isquarantine"
+    FROM dbo."servicetype" t
+    WHERE ($1 IS NULL OR t."servicetypeid" = $1)
+    ORDER BY t."servicetypeid"
+$$;
+
+-- Silos/ServiceType_All
+CREATE TYPE dbo."usp_getservicetype_all_row" AS ("servicetypefullname" text, "servicetypeid" integer, "servicetypename" text);
+CREATE FUNCTION dbo."usp_getservicetype_all"()
+RETURNS SETOF dbo."usp_getservicetype_all_row" LANGUAGE sql STABLE AS $$
+    SELECT t."servicetypefullname",
+           t."servicetypeid",
+           t."servicetypename"
+    FROM dbo."servicetype" t
+    ORDER BY t."servicetypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- SmartMeterGroup
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/SmartMeterGroup
+CREATE TYPE dbo."usp_getsmartmetergroup_row" AS ("smartmetergroupid" integer, "smartmetergroupname" text);
+CREATE FUNCTION dbo."usp_getsmartmetergroup"()
+RETURNS SETOF dbo."usp_getsmartmetergroup_row" LANGUAGE sql STABLE AS $$
+    SELECT t."smartmetergroupid",
+           t."smartmetergroupname"
+    FROM dbo."smartmetergroup" t
+    ORDER BY t."smartmetergroupid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StockLocation
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StockLocation
+CREATE FUNCTION dbo."usp_deletestocklocation"("stocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."stocklocation" t WHERE t."stocklocationid" = $1;
+END $$;
+
+-- Silos/StockLocation_AddDispatchPallet
+CREATE FUNCTION dbo."usp_processstocklocation_adddispatchpallet"("dispatchorderid" integer DEFAULT NULL, "layercount" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationname" text DEFAULT NULL, INOUT "stocklocationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."stocklocation" AS t ("dispatchorderid", "layercount", "locationid", "parentstocklocationname") VALUES ($1, $2, $3, $4) RETURNING t."stocklocationid" INTO "usp_processstocklocation_adddispatchpallet"."stocklocationid";
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AddDispatchPallet', "usp_processstocklocation_adddispatchpallet"."stocklocationid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($4::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($5::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_AddStockCage
+CREATE FUNCTION dbo."usp_processstocklocation_addstockcage"("consignmentclientid" integer DEFAULT NULL, "layercount" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, INOUT "stockcagestocklocationid" integer DEFAULT NULL, "parentstocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."stocklocation" AS t ("consignmentclientid", "layercount", "locationid", "isinternal", "isstockcageforeignasset", "stockcageassetmodelid", "stockcageassetstatusid", "stockcagefailurecategoryid", "stockcagemodelgroupid", "stockcageservicecontractid", "stockcagestocklocationid", "parentstocklocationname", "assettypeid", "isstockcagerepatriation", "stockcageownerclientid", "stockcagereturnreasonid") VALUES ($1, $2, $3, coalesce($4, false), coalesce($5, false), $6, $7, $8, $9, $10, $11, $12, $13, coalesce($14, false), $15, $16);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AddStockCage', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@IsInternal=' || coalesce($4::text, 'NULL') || ', ' || '@IsStockCageForeignAsset=' || coalesce($5::text, 'NULL') || ', ' || '@StockCageAssetModelID=' || coalesce($6::text, 'NULL') || ', ' || '@StockCageAssetStatusID=' || coalesce($7::text, 'NULL') || ', ' || '@StockCageFailureCategoryID=' || coalesce($8::text, 'NULL') || ', ' || '@StockCageModelGroupID=' || coalesce($9::text, 'NULL') || ', ' || '@StockCageServiceContractID=' || coalesce($10::text, 'NULL') || ', ' || '@StockCageStockLocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($12::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($13::text, 'NULL') || ', ' || '@IsStockCageRepatriation=' || coalesce($14::text, 'NULL') || ', ' || '@StockCageOwnerClientID=' || coalesce($15::text, 'NULL') || ', ' || '@StockCageReturnReasonID=' || coalesce($16::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_AssignAllDispatchPalletDispatchLoadID
+CREATE FUNCTION dbo."usp_processstocklocation_assignalldispatchpalletdispatchloadid"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AssignAllDispatchPalletDispatchLoadID', NULL, NULL);
+END $$;
+
+-- Silos/StockLocation_BatchAddHandlingUnit
+CREATE FUNCTION dbo."usp_processstocklocation_batchaddhandlingunit"("consignmentclientid" integer DEFAULT NULL, "handlingunitcount" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, INOUT "handlingunitstocklocationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_BatchAddHandlingUnit', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL') || ', ' || '@HandlingUnitCount=' || coalesce($2::text, 'NULL') || ', ' || '@IsInternal=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL') || ', ' || '@ParentStockLocationID=' || coalesce($5::text, 'NULL') || ', ' || '@HandlingUnitStockLocationID=' || coalesce($6::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_CheckInArea
+CREATE TYPE dbo."usp_getstocklocation_checkinarea_row" AS ("stockcagedefaultlayercount" integer, "stocklocationstocklocationname" text, "locationid" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_checkinarea"("locationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_checkinarea_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stockcagedefaultlayercount",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."locationid"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."locationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_CloseDispatchPallet
+CREATE FUNCTION dbo."usp_processstocklocation_closedispatchpallet"("undo" boolean DEFAULT NULL, "dispatchpalletstocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CloseDispatchPallet', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_CloseStockCage
+CREATE FUNCTION dbo."usp_processstocklocation_closestockcage"("locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CloseStockCage', NULL, '@LocationID=' || coalesce($1::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@Undo=' || coalesce($3::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_CompleteDispatchLayer
+CREATE FUNCTION dbo."usp_processstocklocation_completedispatchlayer"("undo" boolean DEFAULT NULL, "dispatchlayerstocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteDispatchLayer', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchLayerStockLocationID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_CompleteDispatchPallet
+CREATE FUNCTION dbo."usp_processstocklocation_completedispatchpallet"("dispatchpalletstocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteDispatchPallet', NULL, '@DispatchPalletStockLocationID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_CompleteStockCage
+CREATE FUNCTION dbo."usp_processstocklocation_completestockcage"("locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteStockCage', NULL, '@LocationID=' || coalesce($1::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_CompleteStockLayer
+CREATE FUNCTION dbo."usp_processstocklocation_completestocklayer"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteStockLayer', NULL, NULL);
+END $$;
+
+-- Silos/StockLocation_DeliveryPalletCheckIn
+CREATE TYPE dbo."usp_getstocklocation_deliverypalletcheckin_row" AS ("isactive" boolean, "isdeliverypalletcheckedin" boolean, "isdisposalcheckinanddestroy" boolean, "istriagecheckinandprocess" boolean, "salesorderid" integer, "deliverypalletstocklocationid" integer, "deliverypalletstocklocationname" text, "isnotcheckinphotoreq" boolean, "consignmentclientname" text, "isdifferentdeliverypalletlocation" boolean, "userdefaultlocationname" text, "issalesordercheckedin" boolean, "hasnouserdefaultlocation" boolean, "isgasregulatorcheckin" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletcheckin"("deliverypalletstocklocationid" integer DEFAULT NULL, "deliverypalletstocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_deliverypalletcheckin_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isactive",
+           t."isdeliverypalletcheckedin",
+           t."isdisposalcheckinanddestroy",
+           t."istriagecheckinandprocess",
+           t."salesorderid",
+           t."deliverypalletstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
+           t."isnotcheckinphotoreq",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isdifferentdeliverypalletlocation",
+           t."userdefaultlocationname",
+           t."issalesordercheckedin",
+           t."hasnouserdefaultlocation",
+           t."isgasregulatorcheckin"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."deliverypalletstocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_DeliveryPalletCheckIn
+CREATE FUNCTION dbo."usp_processstocklocation_deliverypalletcheckin"("undo" boolean DEFAULT NULL, "deliverypalletstocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DeliveryPalletCheckIn', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DeliveryPalletStockLocationID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_DeliveryPalletLabel
+CREATE TYPE dbo."usp_getstocklocation_deliverypalletlabel_row" AS ("locationname" text, "originatorclientname" text, "salesorderno" integer, "salesordernotext" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationnotext" text, "stocklocationtypename" text, "consignmentclientname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlabel"("stocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlabel_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."originatorclientname",
+           t."salesorderno",
+           t."salesordernotext",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."stocklocationnotext",
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid")
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_DeliveryPalletList
+CREATE TYPE dbo."usp_getstocklocation_deliverypalletlist_row" AS ("parentstocklocationname" text, "salesorderid" integer, "salesorderlinecount" integer, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "isactive" boolean, "isnotactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "stocklocationstatusid" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlist"("salesorderid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, "stocklocationstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."parentstocklocationname",
+           t."salesorderid",
+           t."salesorderlinecount",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."trafficlightid",
+           t."isactive",
+           t."isnotactive",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."parentstocklocationid",
+           t."stocklocationstatusid"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+      AND ($2 IS NULL OR t."locationid" = $2)
+      AND ($3 IS NULL OR t."parentstocklocationid" = $3)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_DeliveryPalletParentStockLocationID
+CREATE FUNCTION dbo."usp_processstocklocation_deliverypalletparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DeliveryPalletParentStockLocationID', "usp_processstocklocation_deliverypalletparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_DispatchLayerList
+CREATE TYPE dbo."usp_getstocklocation_dispatchlayerlist_row" AS ("assetcount" integer, "dispatchlayercompletedtext" text, "dispatchpalletstocklocationid" integer, "isactive" boolean, "isdispatchlayercomplete" boolean, "isnotdispatchlayercomplete" boolean, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "stocklocationno" integer, "assettypename" text);
+CREATE FUNCTION dbo."usp_getstocklocation_dispatchlayerlist"()
+RETURNS SETOF dbo."usp_getstocklocation_dispatchlayerlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcount",
+           t."dispatchlayercompletedtext",
+           t."dispatchpalletstocklocationid",
+           t."isactive",
+           t."isdispatchlayercomplete",
+           t."isnotdispatchlayercomplete",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."trafficlightid",
+           t."stocklocationno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid")
+    FROM dbo."stocklocation" t
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_DispatchLayerSimpleList
+CREATE TYPE dbo."usp_getstocklocation_dispatchlayersimplelist_row" AS ("dispatchpalletstocklocationid" integer, "isactive" boolean, "stocklocationid" integer, "stocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_dispatchlayersimplelist"()
+RETURNS SETOF dbo."usp_getstocklocation_dispatchlayersimplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchpalletstocklocationid",
+           t."isactive",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
+    FROM dbo."stocklocation" t
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_DispatchPallet
+CREATE TYPE dbo."usp_getstocklocation_dispatchpallet_row" AS ("dispatchpalletmovementcount" integer, "dispatchpalletstocklocationid" integer, "isactive" boolean, "isclosed" boolean, "iscomplete" boolean, "isempty" boolean, "isnotclosed" boolean, "layercount" integer, "locationid" integer, "locationname" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "stocklocationstocklocationname" text, "trafficlightid" integer, "dispatchorderid" integer, "parentstocklocationname" text, "dispatchloadid" integer, "subtitletext" text, "addedtext" text, "closedtext" text, "completedtext" text, "isonload" boolean, "totalmovementcount" integer, "salesorderline_isinstockcount" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_dispatchpallet"("stocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_dispatchpallet_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchpalletmovementcount",
+           t."dispatchpalletstocklocationid",
+           t."isactive",
+           t."isclosed",
+           t."iscomplete",
+           t."isempty",
+           t."isnotclosed",
+           t."layercount",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."trafficlightid",
+           t."dispatchorderid",
+           t."parentstocklocationname",
+           t."dispatchloadid",
+           t."subtitletext",
+           t."addedtext",
+           t."closedtext",
+           t."completedtext",
+           t."isonload",
+           t."totalmovementcount",
+           t."salesorderline_isinstockcount"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_DispatchPallet
+CREATE FUNCTION dbo."usp_savestocklocation_dispatchpallet"("isactive" boolean DEFAULT NULL, "layercount" integer DEFAULT NULL, INOUT "dispatchpalletstocklocationid" integer DEFAULT NULL, "dispatchloadid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."stocklocation" ("isactive", "layercount", "dispatchpalletstocklocationid", "dispatchloadid") VALUES (coalesce($1, false), $2, $3, $4);
+END $$;
+
+-- Silos/StockLocation_DispatchPalletIsCompleteOrClosedList
+CREATE TYPE dbo."usp_getstocklocation_dispatchpalletiscompleteorclosedlist_row" AS ("dispatchorderid" integer, "dispatchpalletstocklocationid" integer, "dispatchpalletstocklocationname" text, "layercount" integer, "locationid" integer, "locationname" text, "stocklocationstatusname" text, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "trafficlightid" integer, "isselected" boolean, "dispatchorderfullname" text, "salesorderline_isinstockcount" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_dispatchpalletiscompleteorclosedlist"("dispatchorderid" integer DEFAULT NULL, "dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_dispatchpalletiscompleteorclosedlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchorderid",
+           t."dispatchpalletstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpalletstocklocationid"),
+           t."layercount",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."stocklocationstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."trafficlightid",
+           t."isselected",
+           t."dispatchorderfullname",
+           t."salesorderline_isinstockcount"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
+      AND ($3 IS NULL OR t."locationid" = $3)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_DispatchPalletLabel
+CREATE TYPE dbo."usp_getstocklocation_dispatchpalletlabel_row" AS ("addeddatetime" timestamp, "compositeconsignmentclientname" text, "dispatchorderno" integer, "dispatchordernotext" text, "dispatchtoclientname" text, "dispatchtoshortaddress" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationtypename" text, "ownerclientname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_dispatchpalletlabel"("stocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_dispatchpalletlabel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addeddatetime",
+           t."compositeconsignmentclientname",
+           t."dispatchorderno",
+           t."dispatchordernotext",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
+           t."dispatchtoshortaddress",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid")
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_DispatchPalletList
+CREATE TYPE dbo."usp_getstocklocation_dispatchpalletlist_row" AS ("addedtext" text, "dispatchpalletstocklocationid" integer, "dispatchpalletstocklocationname" text, "layercount" integer, "locationid" integer, "locationname" text, "stocklocationstatusname" text, "stocklocationstocklocationname" text, "trafficlightid" integer, "dispatchorderid" integer, "dispatchloadid" integer, "isactive" boolean, "dispatchloadnotext" text, "dispatchtoshortaddress" text, "dispatchtoclientid" integer, "dispatchtoclientname" text, "consignmentclientname" text, "dispatchorderno" integer, "stocklocationstocklocationid" integer, "filterstocklocationstatusid" integer, "dispatchorderstatusname" text, "salesorderline_isinstockcount" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_dispatchpalletlist"("dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "dispatchloadid" integer DEFAULT NULL, "dispatchtoclientid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "filterstocklocationstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_dispatchpalletlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."dispatchpalletstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpalletstocklocationid"),
+           t."layercount",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."trafficlightid",
+           t."dispatchorderid",
+           t."dispatchloadid",
+           t."isactive",
+           t."dispatchloadnotext",
+           t."dispatchtoshortaddress",
+           t."dispatchtoclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."dispatchorderno",
+           t."stocklocationstocklocationid",
+           t."filterstocklocationstatusid",
+           t."dispatchorderstatusname",
+           t."salesorderline_isinstockcount"
+    FROM dbo."stocklocation" t
+    WHERE ($2 IS NULL OR t."locationid" = $2)
+      AND ($3 IS NULL OR t."dispatchorderid" = $3)
+      AND ($4 IS NULL OR t."dispatchloadid" = $4)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_DispatchPalletParentStockLocationID
+CREATE FUNCTION dbo."usp_processstocklocation_dispatchpalletparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DispatchPalletParentStockLocationID', "usp_processstocklocation_dispatchpalletparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_EmptyStockCage
+CREATE FUNCTION dbo."usp_processstocklocation_emptystockcage"("stockcagestocklocationid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_EmptyStockCage', NULL, '@StockCageStockLocationID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_GenerateStockCage
+CREATE FUNCTION dbo."usp_processstocklocation_generatestockcage"("assetid" integer DEFAULT NULL, "assetmatchtypeid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "hascheckinphoto" boolean DEFAULT NULL, "layercount" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationname" text DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_GenerateStockCage', NULL, '@AssetID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetMatchTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@AssetModelID=' || coalesce($3::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($4::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($5::text, 'NULL') || ', ' || '@HasCheckInPhoto=' || coalesce($6::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($11::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($12::text, 'NULL') || ', ' || '@ReturnReasonID=' || coalesce($13::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_HandlingUnit
+CREATE TYPE dbo."usp_getstocklocation_handlingunit_row" AS ("handlingunitstocklocationid" integer, "isactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "parentstocklocationname" text, "stocklocationid" integer, "stocklocationname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "stockcagecount" integer, "stockcagemovementcount" integer, "handlingunitmovementcount" integer, "assetcount" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_handlingunit"("stocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_handlingunit_row" LANGUAGE sql STABLE AS $$
+    SELECT t."handlingunitstocklocationid",
+           t."isactive",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."parentstocklocationid",
+           t."parentstocklocationname",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isinternal",
+           t."stockcagecount",
+           t."stockcagemovementcount",
+           t."handlingunitmovementcount",
+           t."assetcount"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_HandlingUnit
+CREATE FUNCTION dbo."usp_savestocklocation_handlingunit"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."stocklocation" DEFAULT VALUES;
+END $$;
+
+-- Silos/StockLocation_HandlingUnitLabel
+CREATE TYPE dbo."usp_getstocklocation_handlingunitlabel_row" AS ("compositeclientname" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationtypename" text);
+CREATE FUNCTION dbo."usp_getstocklocation_handlingunitlabel"("stocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_handlingunitlabel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."compositeclientname",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid")
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_HandlingUnitList
+CREATE TYPE dbo."usp_getstocklocation_handlingunitlist_row" AS ("addedtext" text, "isactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "parentstocklocationname" text, "stocklocationid" integer, "stocklocationname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "stockcagecount" integer, "assetcount" integer, "islastadded" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_handlingunitlist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "islastadded" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_handlingunitlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."isactive",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."parentstocklocationid",
+           t."parentstocklocationname",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isinternal",
+           t."stockcagecount",
+           t."assetcount",
+           t."islastadded"
+    FROM dbo."stocklocation" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+      AND ($2 IS NULL OR t."locationid" = $2)
+      AND ($3 IS NULL OR t."parentstocklocationid" = $3)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND (NOT coalesce($6, false) OR t."isinternal")
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_HandlingUnitParentStockLocationID
+CREATE FUNCTION dbo."usp_processstocklocation_handlingunitparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_HandlingUnitParentStockLocationID', "usp_processstocklocation_handlingunitparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_ItemList
+CREATE TYPE dbo."usp_getstocklocation_itemlist_row" AS ("assetcount" integer, "hasasset" boolean, "isdispatchpallet" boolean, "ishandlingunit" boolean, "isnotdeliverypallet" boolean, "isstockcage" boolean, "itemstocklocationid" integer, "itemstocklocationname" text, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "stocklocationtypeid" integer, "stocklocationtypename" text, "hasnoasset" boolean, "locationid" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_itemlist"("hasasset" boolean DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "stocklocationtypeid" integer DEFAULT NULL, "hasnoasset" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_itemlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcount",
+           t."hasasset",
+           t."isdispatchpallet",
+           t."ishandlingunit",
+           t."isnotdeliverypallet",
+           t."isstockcage",
+           t."itemstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
+           t."stocklocationstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."stocklocationtypeid",
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
+           t."hasnoasset",
+           t."locationid"
+    FROM dbo."stocklocation" t
+    WHERE ($5 IS NULL OR t."locationid" = $5)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_ItemReportList
+CREATE TYPE dbo."usp_getstocklocation_itemreportlist_row" AS ("assetcount" integer, "hasasset" boolean, "hasnoasset" boolean, "itemstocklocationid" integer, "itemstocklocationname" text, "locationid" integer, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "stocklocationtypeid" integer, "stocklocationtypename" text);
+CREATE FUNCTION dbo."usp_getstocklocation_itemreportlist"("hasasset" boolean DEFAULT NULL, "hasnoasset" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "stocklocationtypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_itemreportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcount",
+           t."hasasset",
+           t."hasnoasset",
+           t."itemstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
+           t."locationid",
+           t."stocklocationstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."stocklocationtypeid",
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid")
+    FROM dbo."stocklocation" t
+    WHERE ($3 IS NULL OR t."locationid" = $3)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_Label
+CREATE TYPE dbo."usp_getstocklocation_label_row" AS ("stocklocationid" integer, "stocklocationname" text, "stocklocationtypename" text, "originatorclientname" text, "compositeconsignmentclientname" text, "locationname" text, "stocklocationnotext" text, "salesorderno" integer, "salesordernotext" text, "addeddatetime" timestamp, "dispatchorderno" integer, "dispatchordernotext" text, "dispatchtoclientname" text, "dispatchtoshortaddress" text, "ownerclientname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_label"("stocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_label_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
+           t."originatorclientname",
+           t."compositeconsignmentclientname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."stocklocationnotext",
+           t."salesorderno",
+           t."salesordernotext",
+           t."addeddatetime",
+           t."dispatchorderno",
+           t."dispatchordernotext",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
+           t."dispatchtoshortaddress",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid")
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_Overnight
+CREATE FUNCTION dbo."usp_processstocklocation_overnight"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_Overnight', NULL, NULL);
+END $$;
+
+-- Silos/StockLocation_SimpleList
+CREATE TYPE dbo."usp_getstocklocation_simplelist_row" AS ("locationid" integer, "stocklocationid" integer, "salesorderid" integer, "isactive" boolean, "stocklocationname" text, "parentstocklocationname" text, "locationname" text, "stocklocationtypename" text, "parentparentstocklocationname" text, "stocklocationtypeid" integer, "isparenthandlingunit" boolean, "ishandlingunit" boolean, "isinternal" boolean, "ismoveable" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_simplelist"("stocklocationid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."locationid",
+           t."stocklocationid",
+           t."salesorderid",
+           t."isactive",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."parentstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
+           t."parentparentstocklocationname",
+           t."stocklocationtypeid",
+           t."isparenthandlingunit",
+           t."ishandlingunit",
+           t."isinternal",
+           t."ismoveable"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
+      AND (NOT coalesce($2, false) OR t."isactive")
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockCage
+CREATE TYPE dbo."usp_getstocklocation_stockcage_row" AS ("layercount" integer, "locationid" integer, "locationname" text, "stockcageassettypename" text, "stockcageservicecontractid" integer, "stockcageservicecontractname" text, "stocklocationid" integer, "assetcount" integer, "stockcageassetmodelname" text, "stockcageassetstatusname" text, "stocklocationname" text, "isactive" boolean, "stockcagestocklocationid" integer, "stockcageassetstatustrafficlightid" integer, "isstockcageforeignasset" boolean, "assetmovementcount" integer, "stockcagemovementcount" integer, "stockcagefailurecategoryname" text, "stockcagemodelgroupname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "handlingunitstocklocationname" text, "stocklocationstocklocationname" text, "stockcageassetmodelid" integer, "stockcageassetstatusid" integer, "stockcagefailurecategoryid" integer, "stockcagemodelgroupid" integer, "isallcriticalfailwithwarranty" boolean, "stocklocationstatusname" text, "trafficlightid" integer, "isclosed" boolean, "isempty" boolean, "iscomplete" boolean, "ischeckedinservicecontractreq" boolean, "isnotclosed" boolean, "assettypeid" integer, "dispatchorderid" integer, "closedtext" text, "completedtext" text, "addedtext" text, "isstockcagerepatriation" boolean, "stockcageownerclientid" integer, "stockcageownerclientname" text, "stockcagereturnreasonid" integer, "stockcagereturnreasonname" text, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcage"("stocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stockcage_row" LANGUAGE sql STABLE AS $$
+    SELECT t."layercount",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."stockcageassettypename",
+           t."stockcageservicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
+           t."stocklocationid",
+           t."assetcount",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."isactive",
+           t."stockcagestocklocationid",
+           t."stockcageassetstatustrafficlightid",
+           t."isstockcageforeignasset",
+           t."assetmovementcount",
+           t."stockcagemovementcount",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isinternal",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."stockcageassetmodelid",
+           t."stockcageassetstatusid",
+           t."stockcagefailurecategoryid",
+           t."stockcagemodelgroupid",
+           t."isallcriticalfailwithwarranty",
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."trafficlightid",
+           t."isclosed",
+           t."isempty",
+           t."iscomplete",
+           t."ischeckedinservicecontractreq",
+           t."isnotclosed",
+           t."assettypeid",
+           t."dispatchorderid",
+           t."closedtext",
+           t."completedtext",
+           t."addedtext",
+           t."isstockcagerepatriation",
+           t."stockcageownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
+           t."stockcagereturnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."stockcagereturnreasonid"),
+           t."isgasregulator"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockCage
+CREATE FUNCTION dbo."usp_savestocklocation_stockcage"("isactive" boolean DEFAULT NULL, "layercount" integer DEFAULT NULL, INOUT "stocklocationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."stocklocation" AS t ("isactive", "layercount") VALUES (coalesce($1, false), $2) RETURNING t."stocklocationid" INTO "usp_savestocklocation_stockcage"."stocklocationid";
+    ELSE
+        UPDATE dbo."stocklocation" AS t SET "isactive" = coalesce($1, false), "layercount" = $2 WHERE t."stocklocationid" = $3;
+    END IF;
+END $$;
+
+-- Silos/StockLocation_StockCageByHandlingUnitList
+CREATE TYPE dbo."usp_getstocklocation_stockcagebyhandlingunitlist_row" AS ("addedtext" text, "assetcount" integer, "consignmentclientname" text, "isactive" boolean, "isinternal" boolean, "isstockcageforeignasset" boolean, "layercount" integer, "stockcageassetmodelname" text, "stockcageassetstatusname" text, "stockcageassettypename" text, "stockcagefailurecategoryname" text, "stockcagemodelgroupname" text, "stockcageservicecontractname" text, "stocklocationid" integer, "stocklocationname" text, "handlingunitstocklocationid" integer, "trafficlightid" integer, "stocklocationstatusname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagebyhandlingunitlist"("handlingunitstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stockcagebyhandlingunitlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."assetcount",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isactive",
+           t."isinternal",
+           t."isstockcageforeignasset",
+           t."layercount",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
+           t."stockcageassettypename",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."handlingunitstocklocationid",
+           t."trafficlightid",
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid")
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."handlingunitstocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockCageCount
+CREATE TYPE dbo."usp_getstocklocation_stockcagecount_row" AS ("locationid" integer, "stockcagecount" integer, "stockcageservicecontractid" integer, "isstockcageforeignasset" boolean, "consignmentclientid" integer, "isinternal" boolean, "stockcageassetmodelid" integer, "stockcageassetstatusid" integer, "stockcagefailurecategoryid" integer, "stockcagemodelgroupid" integer, "assettypeid" integer, "isstockcagerepatriation" boolean, "stockcageownerclientid" integer, "stockcagereturnreasonid" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagecount"("locationid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stockcagecount_row" LANGUAGE sql STABLE AS $$
+    SELECT t."locationid",
+           t."stockcagecount",
+           t."stockcageservicecontractid",
+           t."isstockcageforeignasset",
+           t."consignmentclientid",
+           t."isinternal",
+           t."stockcageassetmodelid",
+           t."stockcageassetstatusid",
+           t."stockcagefailurecategoryid",
+           t."stockcagemodelgroupid",
+           t."assettypeid",
+           t."isstockcagerepatriation",
+           t."stockcageownerclientid",
+           t."stockcagereturnreasonid"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."locationid" = $1)
+      AND ($2 IS NULL OR t."stockcageservicecontractid" = $2)
+      AND (NOT coalesce($3, false) OR t."isstockcageforeignasset")
+      AND ($4 IS NULL OR t."consignmentclientid" = $4)
+      AND (NOT coalesce($5, false) OR t."isinternal")
+      AND ($6 IS NULL OR t."stockcageassetmodelid" = $6)
+      AND ($7 IS NULL OR t."stockcageassetstatusid" = $7)
+      AND ($8 IS NULL OR t."stockcagefailurecategoryid" = $8)
+      AND ($9 IS NULL OR t."stockcagemodelgroupid" = $9)
+      AND ($10 IS NULL OR t."assettypeid" = $10)
+      AND (NOT coalesce($11, false) OR t."isstockcagerepatriation")
+      AND ($12 IS NULL OR t."stockcageownerclientid" = $12)
+      AND ($13 IS NULL OR t."stockcagereturnreasonid" = $13)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockCageLabel
+CREATE TYPE dbo."usp_getstocklocation_stockcagelabel_row" AS ("compositeclientname" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationtypename" text);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagelabel"("stocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stockcagelabel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."compositeclientname",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid")
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockCageList
+CREATE TYPE dbo."usp_getstocklocation_stockcagelist_row" AS ("isactive" boolean, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "assetcount" integer, "layercount" integer, "stockcageassetmodelid" integer, "stockcageassetmodelname" text, "stockcageassetstatusid" integer, "stockcageassetstatusname" text, "stockcageassettypename" text, "stockcageservicecontractid" integer, "stockcageservicecontractname" text, "locationname" text, "addedtext" text, "stockcagefailurecategoryid" integer, "stockcagefailurecategoryname" text, "stockcagemodelgroupid" integer, "stockcagemodelgroupname" text, "consignmentclientid" integer, "consignmentclientname" text, "handlingunitstocklocationname" text, "stocklocationstocklocationname" text, "stocklocationstocklocationid" integer, "stocklocationstatusname" text, "trafficlightid" integer, "filterstocklocationstatusid" integer, "assettypeid" integer, "dayssincelastassetauditstocktake" text, "dayssincelastnonassetauditstocktake" text, "lastassetauditstocktakedate" date, "lastnonassetauditstocktakedate" date, "stockcageownerclientid" integer, "stockcageownerclientname" text, "stockcagereturnreasonid" integer, "stockcagereturnreasonname" text, "workflowtypename" text, "isinternal" boolean, "isstockcageforeignasset" boolean, "isstockcagerepatriation" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagelist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, "addeddate" date DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "filterstocklocationstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "lastassetauditstocktakedatefrom" date DEFAULT NULL, "lastassetauditstocktakedateto" date DEFAULT NULL, "lastnonassetauditstocktakedatefrom" date DEFAULT NULL, "lastnonassetauditstocktakedateto" date DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isactive",
+           t."locationid",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."assetcount",
+           t."layercount",
+           t."stockcageassetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
+           t."stockcageassetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
+           t."stockcageassettypename",
+           t."stockcageservicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."addedtext",
+           t."stockcagefailurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
+           t."stockcagemodelgroupid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."stocklocationstocklocationid",
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."trafficlightid",
+           t."filterstocklocationstatusid",
+           t."assettypeid",
+           t."dayssincelastassetauditstocktake",
+           t."dayssincelastnonassetauditstocktake",
+           t."lastassetauditstocktakedate",
+           t."lastnonassetauditstocktakedate",
+           t."stockcageownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
+           t."stockcagereturnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."stockcagereturnreasonid"),
+           t."workflowtypename",
+           t."isinternal",
+           t."isstockcageforeignasset",
+           t."isstockcagerepatriation"
+    FROM dbo."stocklocation" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+      AND ($2 IS NULL OR t."locationid" = $2)
+      AND ($4 IS NULL OR t."stockcageassetmodelid" = $4)
+      AND ($5 IS NULL OR t."stockcageassetstatusid" = $5)
+      AND ($6 IS NULL OR t."stockcageservicecontractid" = $6)
+      AND ($8 IS NULL OR t."stockcagefailurecategoryid" = $8)
+      AND ($9 IS NULL OR t."stockcagemodelgroupid" = $9)
+      AND ($10 IS NULL OR t."consignmentclientid" = $10)
+      AND ($14 IS NULL OR t."assettypeid" = $14)
+      AND ($19 IS NULL OR t."stockcageownerclientid" = $19)
+      AND ($20 IS NULL OR t."stockcagereturnreasonid" = $20)
+      AND (NOT coalesce($21, false) OR t."isinternal")
+      AND (NOT coalesce($22, false) OR t."isstockcageforeignasset")
+      AND (NOT coalesce($23, false) OR t."isstockcagerepatriation")
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockCageMixedAsset
+CREATE FUNCTION dbo."usp_processstocklocation_stockcagemixedasset"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_StockCageMixedAsset', NULL, NULL);
+END $$;
+
+-- Silos/StockLocation_StockCageMixedAssetList
+CREATE TYPE dbo."usp_getstocklocation_stockcagemixedassetlist_row" AS ("assetcount" integer, "filterassetserialno" text, "filterconsignmentclientid" integer, "filterdispatchorderid" integer, "filtersalesorderid" integer, "filterservicecontractid" integer, "hasmixedasset" boolean, "hasmixedassetmodel" boolean, "hasmixedassetstatus" boolean, "hasmixedassettype" boolean, "hasmixedconsignmentclient" boolean, "hasmixedservicecontract" boolean, "isselected" boolean, "layercount" integer, "locationid" integer, "stockcagestocklocationid" integer, "stocklocationname" text, "isinternal" boolean, "isnotinternal" boolean, "handlingunitstocklocationname" text, "stocktakeid" integer, "hasmixedfailurecategory" boolean, "hasmixedforeignasset" boolean, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "hasmixedownerclient" boolean, "hasmixedrepatriation" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagemixedassetlist"("filterassetserialno" text DEFAULT NULL, "filterconsignmentclientid" integer DEFAULT NULL, "filterdispatchorderid" integer DEFAULT NULL, "filtersalesorderid" integer DEFAULT NULL, "filterservicecontractid" integer DEFAULT NULL, "hasmixedasset" boolean DEFAULT NULL, "hasmixedassetmodel" boolean DEFAULT NULL, "hasmixedassetstatus" boolean DEFAULT NULL, "hasmixedassettype" boolean DEFAULT NULL, "hasmixedconsignmentclient" boolean DEFAULT NULL, "hasmixedservicecontract" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "isnotinternal" boolean DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, "hasmixedfailurecategory" boolean DEFAULT NULL, "hasmixedforeignasset" boolean DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "hasmixedownerclient" boolean DEFAULT NULL, "hasmixedrepatriation" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stockcagemixedassetlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcount",
+           t."filterassetserialno",
+           t."filterconsignmentclientid",
+           t."filterdispatchorderid",
+           t."filtersalesorderid",
+           t."filterservicecontractid",
+           t."hasmixedasset",
+           t."hasmixedassetmodel",
+           t."hasmixedassetstatus",
+           t."hasmixedassettype",
+           t."hasmixedconsignmentclient",
+           t."hasmixedservicecontract",
+           t."isselected",
+           t."layercount",
+           t."locationid",
+           t."stockcagestocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."isinternal",
+           t."isnotinternal",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
+           t."stocktakeid",
+           t."hasmixedfailurecategory",
+           t."hasmixedforeignasset",
+           t."stocklocationstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."hasmixedownerclient",
+           t."hasmixedrepatriation"
+    FROM dbo."stocklocation" t
+    WHERE ($12 IS NULL OR t."locationid" = $12)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockCageParentStockLocationID
+CREATE FUNCTION dbo."usp_processstocklocation_stockcageparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_StockCageParentStockLocationID', "usp_processstocklocation_stockcageparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StockLocation_StockCageSearch
+CREATE TYPE dbo."usp_getstocklocation_stockcagesearch_row" AS ("isinternal" boolean, "stockcagestocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagesearch"()
+RETURNS SETOF dbo."usp_getstocklocation_stockcagesearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isinternal",
+           t."stockcagestocklocationname"
+    FROM dbo."stocklocation" t
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockCageSimpleList
+CREATE TYPE dbo."usp_getstocklocation_stockcagesimplelist_row" AS ("handlingunitstocklocationid" integer, "stocklocationid" integer, "stocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagesimplelist"()
+RETURNS SETOF dbo."usp_getstocklocation_stockcagesimplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."handlingunitstocklocationid",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
+    FROM dbo."stocklocation" t
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockLayerList
+CREATE TYPE dbo."usp_getstocklocation_stocklayerlist_row" AS ("assetcount" integer, "isactive" boolean, "isstocklayercomplete" boolean, "stocklayercompletedtext" text, "stocklocationid" integer, "stocklocationname" text, "isnotstocklayercomplete" boolean, "stockcagestocklocationid" integer, "stocklocationstatusname" text, "trafficlightid" integer, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "stocklocationno" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_stocklayerlist"("isactive" boolean DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stocklayerlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcount",
+           t."isactive",
+           t."isstocklayercomplete",
+           t."stocklayercompletedtext",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."isnotstocklayercomplete",
+           t."stockcagestocklocationid",
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."trafficlightid",
+           t."stockcagestocklocationname",
+           t."stocklayerstocklocationname",
+           t."stocklocationno"
+    FROM dbo."stocklocation" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+      AND ($2 IS NULL OR t."stockcagestocklocationid" = $2)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockLayerSimpleList
+CREATE TYPE dbo."usp_getstocklocation_stocklayersimplelist_row" AS ("isactive" boolean, "stockcagestocklocationid" integer, "stocklocationid" integer, "stocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_stocklayersimplelist"("isactive" boolean DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stocklayersimplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isactive",
+           t."stockcagestocklocationid",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
+    FROM dbo."stocklocation" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+      AND ($2 IS NULL OR t."stockcagestocklocationid" = $2)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockLocation
+CREATE FUNCTION dbo."usp_savestocklocation_stocklocation"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."stocklocation" DEFAULT VALUES;
+END $$;
+
+-- Silos/StockLocation_StockLocationList
+CREATE TYPE dbo."usp_getstocklocation_stocklocationlist_row" AS ("isactive" boolean, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "isnotunknown" boolean, "dayssincelaststocktake" text, "laststocktakedate" date, "isexcludefromstorageinvoicing" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_stocklocationlist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "isnotunknown" boolean DEFAULT NULL, "laststocktakedatefrom" date DEFAULT NULL, "laststocktakedateto" date DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stocklocationlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isactive",
+           t."locationid",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."isnotunknown",
+           t."dayssincelaststocktake",
+           t."laststocktakedate",
+           t."isexcludefromstorageinvoicing"
+    FROM dbo."stocklocation" t
+    WHERE (NOT coalesce($1, false) OR t."isactive")
+      AND ($2 IS NULL OR t."locationid" = $2)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_StockTakeSearch
+CREATE TYPE dbo."usp_getstocklocation_stocktakesearch_row" AS ("parenthandlingunitstocklocationname" text, "stocklocationname" text, "stocktakeitemstatusid" integer, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "ishandlingunit" boolean, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_stocktakesearch"("parenthandlingunitstocklocationname" text DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stocktakesearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."parenthandlingunitstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."stocktakeitemstatusid",
+           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
+           t."stocktakestocklocationid",
+           t."ishandlingunit",
+           t."trafficlightid"
+    FROM dbo."stocklocation" t
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_SuggestedDispatchPallet
+CREATE TYPE dbo."usp_getstocklocation_suggesteddispatchpallet_row" AS ("assetid" integer, "dispatchorderid" integer, "dispatchpalletstocklocationid" integer, "dispatchpalletstocklocationname" text, "layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_suggesteddispatchpallet"("assetid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_suggesteddispatchpallet_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."dispatchorderid",
+           t."dispatchpalletstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpalletstocklocationid"),
+           t."layercount",
+           t."parentstocklocationfullname",
+           t."stockcagestocklocationid"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+      AND ($2 IS NULL OR t."dispatchorderid" = $2)
+      AND ($3 IS NULL OR t."stockcagestocklocationid" = $3)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_SuggestedStockCageByAssetID
+CREATE TYPE dbo."usp_getstocklocation_suggestedstockcagebyassetid_row" AS ("assetid" integer, "hascheckinphoto" boolean, "layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "assetmodelid" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_suggestedstockcagebyassetid"("assetid" integer DEFAULT NULL, "hascheckinphoto" boolean DEFAULT NULL, "assetmodelid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_suggestedstockcagebyassetid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."hascheckinphoto",
+           t."layercount",
+           t."parentstocklocationfullname",
+           t."stockcagestocklocationid",
+           t."stockcagestocklocationname",
+           t."assetmodelid"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+      AND (NOT coalesce($2, false) OR t."hascheckinphoto")
+      AND ($3 IS NULL OR t."assetmodelid" = $3)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_SuggestedStockCageCheckIn
+CREATE TYPE dbo."usp_getstocklocation_suggestedstockcagecheckin_row" AS ("assetmatchtypeid" integer, "assetmodelid" integer, "assettypeid" integer, "consignmentclientid" integer, "hascheckinphoto" boolean, "layercount" integer, "locationid" integer, "parentstocklocationfullname" text, "salesorderid" integer, "servicecontractid" integer, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "compositeownerclientid" integer, "returnreasonid" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_suggestedstockcagecheckin"("assetmatchtypeid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "hascheckinphoto" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_suggestedstockcagecheckin_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmatchtypeid",
+           t."assetmodelid",
+           t."assettypeid",
+           t."consignmentclientid",
+           t."hascheckinphoto",
+           t."layercount",
+           t."locationid",
+           t."parentstocklocationfullname",
+           t."salesorderid",
+           t."servicecontractid",
+           t."stockcagestocklocationid",
+           t."stockcagestocklocationname",
+           t."compositeownerclientid",
+           t."returnreasonid"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."assetmatchtypeid" = $1)
+      AND ($2 IS NULL OR t."assetmodelid" = $2)
+      AND ($3 IS NULL OR t."assettypeid" = $3)
+      AND ($4 IS NULL OR t."consignmentclientid" = $4)
+      AND (NOT coalesce($5, false) OR t."hascheckinphoto")
+      AND ($6 IS NULL OR t."locationid" = $6)
+      AND ($7 IS NULL OR t."salesorderid" = $7)
+      AND ($8 IS NULL OR t."servicecontractid" = $8)
+      AND ($10 IS NULL OR t."returnreasonid" = $10)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_Summary
+CREATE TYPE dbo."usp_getstocklocation_summary_row" AS ("assetcount" integer, "deliverypalletcount" integer, "dispatchpalletcount" integer, "handlingunitcount" integer, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "hasasset" boolean, "hasnoasset" boolean, "stockcagenohandlingunitcount" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_summary"("locationid" integer DEFAULT NULL, "hasasset" boolean DEFAULT NULL, "hasnoasset" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_summary_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcount",
+           t."deliverypalletcount",
+           t."dispatchpalletcount",
+           t."handlingunitcount",
+           t."locationid",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           t."hasasset",
+           t."hasnoasset",
+           t."stockcagenohandlingunitcount"
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."locationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_Validate
+CREATE TYPE dbo."usp_getstocklocation_validate_row" AS ("recordstatus" text, "stocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_validate"()
+RETURNS SETOF dbo."usp_getstocklocation_validate_row" LANGUAGE sql STABLE AS $$
+    SELECT t."recordstatus",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
+    FROM dbo."stocklocation" t
+    ORDER BY t."stocklocationid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StockLocationMovement
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StockLocationMovement_HandlingUnitStockCageList
+CREATE TYPE dbo."usp_getstocklocationmovement_handlingunitstockcagelist_row" AS ("addedtext" text, "fromhandlingunitstocklocationname" text, "fromlocationname" text, "fromstocklocationstocklocationname" text, "handlingunitstocklocationid" integer, "itemstocklocationid" integer, "itemstocklocationname" text, "movementid" integer, "movementtypename" text, "tohandlingunitstocklocationname" text, "tolocationname" text, "tostocklocationstocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocationmovement_handlingunitstockcagelist"("handlingunitstocklocationid" integer DEFAULT NULL, "itemstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocationmovement_handlingunitstockcagelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."fromhandlingunitstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationstocklocationid"),
+           t."handlingunitstocklocationid",
+           t."itemstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
+           t."movementid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."tohandlingunitstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationstocklocationid")
+    FROM dbo."stocklocationmovement" t
+    ORDER BY t."stocklocationmovementid"
+$$;
+
+-- Silos/StockLocationMovement_ItemStockLocationList
+CREATE TYPE dbo."usp_getstocklocationmovement_itemstocklocationlist_row" AS ("addedtext" text, "fromhandlingunitstocklocationname" text, "fromlocationname" text, "fromstocklocationstocklocationname" text, "haspicklistid" integer, "hasstocktakeid" integer, "itemstocklocationid" integer, "movementid" integer, "movementtypename" text, "picklistid" integer, "picklistref" text, "stocktakeid" integer, "stocktakeref" text, "tohandlingunitstocklocationname" text, "tolocationname" text, "tostocklocationstocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocationmovement_itemstocklocationlist"("itemstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocationmovement_itemstocklocationlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."fromhandlingunitstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationstocklocationid"),
+           t."haspicklistid",
+           t."hasstocktakeid",
+           t."itemstocklocationid",
+           t."movementid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."picklistid",
+           t."picklistref",
+           t."stocktakeid",
+           t."stocktakeref",
+           t."tohandlingunitstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationstocklocationid")
+    FROM dbo."stocklocationmovement" t
+    ORDER BY t."stocklocationmovementid"
+$$;
+
+-- Silos/StockLocationMovement_List
+CREATE TYPE dbo."usp_getstocklocationmovement_list_row" AS ("fromhandlingunitstocklocationname" text, "fromlocationname" text, "fromstocklocationstocklocationname" text, "haspicklistid" integer, "itemstocklocationid" integer, "movementid" integer, "movementtypename" text, "picklistid" integer, "tohandlingunitstocklocationname" text, "tolocationname" text, "tostocklocationstocklocationname" text, "itemstocklocationname" text, "hasstocktakeid" integer, "picklistref" text, "stocktakeid" integer, "stocktakeref" text, "addedbyuid" integer, "addedbyuserinitials" text, "addeddatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "dispatchorderid" integer, "dispatchorderno" integer, "fromlocationid" integer, "fromstocklocationstocklocationid" integer, "isdeliverypallet" boolean, "isdispatchpallet" boolean, "ishandlingunit" boolean, "isinternal" boolean, "isstockcage" boolean, "itemstocklocationtypeid" integer, "itemstocklocationtypename" text, "movementtypeid" integer, "stockcageownerclientid" integer, "stockcageownerclientname" text, "tolocationid" integer, "tostocklocationstocklocationid" integer, "salesorderid" integer, "hasdropdown" boolean);
+CREATE FUNCTION dbo."usp_getstocklocationmovement_list"("fromhandlingunitstocklocationname" text DEFAULT NULL, "tohandlingunitstocklocationname" text DEFAULT NULL, "itemstocklocationname" text DEFAULT NULL, "picklistref" text DEFAULT NULL, "stocktakeref" text DEFAULT NULL, "addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "fromstocklocationstocklocationid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "itemstocklocationtypeid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "tostocklocationstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocationmovement_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."fromhandlingunitstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationstocklocationid"),
+           t."haspicklistid",
+           t."itemstocklocationid",
+           t."movementid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."picklistid",
+           t."tohandlingunitstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationstocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
+           t."hasstocktakeid",
+           t."picklistref",
+           t."stocktakeid",
+           t."stocktakeref",
+           t."addedbyuid",
+           t."addedbyuserinitials",
+           t."addeddatetime",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."dispatchorderid",
+           t."dispatchorderno",
+           t."fromlocationid",
+           t."fromstocklocationstocklocationid",
+           t."isdeliverypallet",
+           t."isdispatchpallet",
+           t."ishandlingunit",
+           t."isinternal",
+           t."isstockcage",
+           t."itemstocklocationtypeid",
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."itemstocklocationtypeid"),
+           t."movementtypeid",
+           t."stockcageownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
+           t."tolocationid",
+           t."tostocklocationstocklocationid",
+           t."salesorderid",
+           t."hasdropdown"
+    FROM dbo."stocklocationmovement" t
+    ORDER BY t."stocklocationmovementid"
+$$;
+
+-- Silos/StockLocationMovement_PickListList
+CREATE TYPE dbo."usp_getstocklocationmovement_picklistlist_row" AS ("addedtext" text, "fromlocationname" text, "fromstocklocationstocklocationname" text, "itemstocklocationname" text, "movementid" integer, "movementtypename" text, "picklistid" integer, "tolocationname" text, "tostocklocationstocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocationmovement_picklistlist"("picklistid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocationmovement_picklistlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationstocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
+           t."movementid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."picklistid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationstocklocationid")
+    FROM dbo."stocklocationmovement" t
+    ORDER BY t."stocklocationmovementid"
+$$;
+
+-- Silos/StockLocationMovement_ReportList
+CREATE TYPE dbo."usp_getstocklocationmovement_reportlist_row" AS ("addedbyuid" integer, "addedbyuserinitials" text, "addeddate" date, "addeddatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "dispatchorderno" integer, "fromhandlingunitstocklocationname" text, "fromlocationid" integer, "fromlocationname" text, "fromstocklocationstocklocationid" integer, "fromstocklocationstocklocationname" text, "isinternal" boolean, "itemstocklocationname" text, "itemstocklocationtypeid" integer, "itemstocklocationtypename" text, "movementtypeid" integer, "movementtypename" text, "picklistref" text, "stockcageownerclientid" integer, "stockcageownerclientname" text, "stocktakeref" text, "tohandlingunitstocklocationname" text, "tolocationid" integer, "tolocationname" text, "tostocklocationstocklocationid" integer, "tostocklocationstocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocationmovement_reportlist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "fromhandlingunitstocklocationname" text DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "fromstocklocationstocklocationid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "itemstocklocationname" text DEFAULT NULL, "itemstocklocationtypeid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "picklistref" text DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stocktakeref" text DEFAULT NULL, "tohandlingunitstocklocationname" text DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "tostocklocationstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocationmovement_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedbyuid",
+           t."addedbyuserinitials",
+           t."addeddate",
+           t."addeddatetime",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."dispatchorderno",
+           t."fromhandlingunitstocklocationname",
+           t."fromlocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
+           t."fromstocklocationstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationstocklocationid"),
+           t."isinternal",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
+           t."itemstocklocationtypeid",
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."itemstocklocationtypeid"),
+           t."movementtypeid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."picklistref",
+           t."stockcageownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
+           t."stocktakeref",
+           t."tohandlingunitstocklocationname",
+           t."tolocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
+           t."tostocklocationstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationstocklocationid")
+    FROM dbo."stocklocationmovement" t
+    ORDER BY t."stocklocationmovementid"
+$$;
+
+-- Silos/StockLocationMovement_StocktakeList
+CREATE TYPE dbo."usp_getstocklocationmovement_stocktakelist_row" AS ("addedtext" text, "fromhandlingunitstocklocationname" text, "fromlocationname" text, "fromstocklocationstocklocationname" text, "itemstocklocationname" text, "movementid" integer, "movementtypename" text, "stocktakeid" integer, "tohandlingunitstocklocationname" text, "tolocationname" text, "tostocklocationstocklocationname" text, "trafficlightid" integer, "stocktakestocklocationid" integer, "stocktakeitemstatusname" text);
+CREATE FUNCTION dbo."usp_getstocklocationmovement_stocktakelist"("stocktakeid" integer DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocationmovement_stocktakelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."fromhandlingunitstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationstocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
+           t."movementid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."stocktakeid",
+           t."tohandlingunitstocklocationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationstocklocationid"),
+           t."trafficlightid",
+           t."stocktakestocklocationid",
+           t."stocktakeitemstatusname"
+    FROM dbo."stocklocationmovement" t
+    ORDER BY t."stocklocationmovementid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StockLocationStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StockLocationStatus
+CREATE TYPE dbo."usp_getstocklocationstatus_row" AS ("stocklocationstatusid" integer, "stocklocationstatusname" text, "isalldeliverypallet" boolean, "isallstockcage" boolean, "isalldispatchpallet" boolean);
+CREATE FUNCTION dbo."usp_getstocklocationstatus"("isalldeliverypallet" boolean DEFAULT NULL, "isallstockcage" boolean DEFAULT NULL, "isalldispatchpallet" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocationstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocklocationstatusid",
+           t."stocklocationstatusname",
+           t."isalldeliverypallet",
+           t."isallstockcage",
+           t."isalldispatchpallet"
+    FROM dbo."stocklocationstatus" t
+    ORDER BY t."stocklocationstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StockLocationType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StockLocationType_SimpleList
+CREATE TYPE dbo."usp_getstocklocationtype_simplelist_row" AS ("stocklocationtypeid" integer, "stocklocationtypename" text);
+CREATE FUNCTION dbo."usp_getstocklocationtype_simplelist"()
+RETURNS SETOF dbo."usp_getstocklocationtype_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocklocationtypeid",
+           t."stocklocationtypename"
+    FROM dbo."stocklocationtype" t
+    ORDER BY t."stocklocationtypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StockTake
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StockTake
+CREATE TYPE dbo."usp_getstocktake_row" AS ("locationid" integer, "stocktakeid" integer, "stocktaketypeid" integer, "stocktakeref" text, "stocktakestocklocationcount" integer, "stocktakedate" date, "missingpercent" numeric, "consignmentclientid" integer, "iscancelled" boolean, "iscomplete" boolean, "stocktakestatusname" text, "trafficlightid" integer, "isnotcancelled" boolean, "missingtext" text, "pendingpercent" numeric, "pendingtext" text, "movementcount" integer, "stocklocationmovementcount" integer, "totalstocktakeassetcount" integer, "totalstocktakeitemcount" integer, "stocktakefullname" text, "expectedindifferenthupercent" numeric, "expectedindifferenthutext" text, "expectedinunexpectedhucount" integer, "missingfromunexpectedhucount" integer, "missinginmissinghupercent" numeric, "missinginmissinghutext" text, "pendinginunexpectedhucount" integer, "pendinginpendinghupercent" numeric, "pendinginpendinghutext" text, "isstockcageassetwithoutresort" boolean, "hasnostocktakeassetauditimport" boolean, "hasstocktakeassetauditimport" boolean, "hasstocktakeassetauditimport_invalidimport" boolean, "hasstocktakeassetauditimport_validimport" boolean, "isassetaudit" boolean, "missingfromassetauditpercent" numeric, "missingfromassetaudittext" text, "pendinginassetaudittext" text, "stocktakeassetauditimport_invalidcount" integer, "stocktakeassetauditimport_validcount" integer, "isnotassetaudit" boolean, "hasnostocktakeassetaudit" boolean, "hasstocktakeassetaudit" boolean, "stocktakeassetauditcount" integer, "pendinginassetauditpercent" numeric, "foundinassetauditpercent" numeric, "foundinassetaudittext" text, "allexpectedpercent" numeric, "allexpectedtext" text, "allunexpectedcount" integer, "isdispatchpalletassetwithresort" boolean);
+CREATE FUNCTION dbo."usp_getstocktake"("stocktakeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktake_row" LANGUAGE sql STABLE AS $$
+    SELECT t."locationid",
+           t."stocktakeid",
+           t."stocktaketypeid",
+           t."stocktakeref",
+           (SELECT count(*)::int FROM dbo."stocktakestocklocation" x WHERE x."stocktakeid" = t."stocktakeid"),
+           t."stocktakedate",
+           t."missingpercent",
+           t."consignmentclientid",
+           t."iscancelled",
+           t."iscomplete",
+           (SELECT x."stocktakestatusname" FROM dbo."stocktakestatus" x WHERE x."stocktakestatusid" = t."stocktakestatusid"),
+           t."trafficlightid",
+           t."isnotcancelled",
+           t."missingtext",
+           t."pendingpercent",
+           t."pendingtext",
+           (SELECT count(*)::int FROM dbo."movement" x WHERE x."stocktakeid" = t."stocktakeid"),
+           (SELECT count(*)::int FROM dbo."stocklocationmovement" x WHERE x."stocktakeid" = t."stocktakeid"),
+           t."totalstocktakeassetcount",
+           t."totalstocktakeitemcount",
+           t."stocktakefullname",
+           t."expectedindifferenthupercent",
+           t."expectedindifferenthutext",
+           t."expectedinunexpectedhucount",
+           t."missingfromunexpectedhucount",
+           t."missinginmissinghupercent",
+           t."missinginmissinghutext",
+           t."pendinginunexpectedhucount",
+           t."pendinginpendinghupercent",
+           t."pendinginpendinghutext",
+           t."isstockcageassetwithoutresort",
+           t."hasnostocktakeassetauditimport",
+           t."hasstocktakeassetauditimport",
+           t."hasstocktakeassetauditimport_invalidimport",
+           t."hasstocktakeassetauditimport_validimport",
+           t."isassetaudit",
+           t."missingfromassetauditpercent",
+           t."missingfromassetaudittext",
+           t."pendinginassetaudittext",
+           t."stocktakeassetauditimport_invalidcount",
+           t."stocktakeassetauditimport_validcount",
+           t."isnotassetaudit",
+           t."hasnostocktakeassetaudit",
+           t."hasstocktakeassetaudit",
+           (SELECT count(*)::int FROM dbo."stocktakeassetaudit" x WHERE x."stocktakeid" = t."stocktakeid"),
+           t."pendinginassetauditpercent",
+           t."foundinassetauditpercent",
+           t."foundinassetaudittext",
+           t."allexpectedpercent",
+           t."allexpectedtext",
+           t."allunexpectedcount",
+           t."isdispatchpalletassetwithresort"
+    FROM dbo."stocktake" t
+    WHERE ($1 IS NULL OR t."stocktakeid" = $1)
+    ORDER BY t."stocktakeid"
+$$;
+
+-- Silos/StockTake
+CREATE FUNCTION dbo."usp_savestocktake"("locationid" integer DEFAULT NULL, INOUT "stocktakeid" integer DEFAULT NULL, "stocktaketypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."stocktake" AS t ("locationid", "stocktaketypeid", "consignmentclientid") VALUES ($1, $3, $4) RETURNING t."stocktakeid" INTO "usp_savestocktake"."stocktakeid";
+    ELSE
+        UPDATE dbo."stocktake" AS t SET "locationid" = $1, "stocktaketypeid" = $3, "consignmentclientid" = $4 WHERE t."stocktakeid" = $2;
+    END IF;
+END $$;
+
+-- Silos/StockTake_Simple
+CREATE TYPE dbo."usp_getstocktake_simple_row" AS ("stocktakeid" integer, "stocktakefullname" text, "isstockcageassetwithoutresort" boolean, "isdispatchpalletassetwithresort" boolean);
+CREATE FUNCTION dbo."usp_getstocktake_simple"("stocktakeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktake_simple_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocktakeid",
+           t."stocktakefullname",
+           t."isstockcageassetwithoutresort",
+           t."isdispatchpalletassetwithresort"
+    FROM dbo."stocktake" t
+    WHERE ($1 IS NULL OR t."stocktakeid" = $1)
+    ORDER BY t."stocktakeid"
+$$;
+
+-- Silos/Stocktake_CalcTotals
+CREATE FUNCTION dbo."usp_processstocktake_calctotals"("stocktakeid" integer DEFAULT NULL, "issystem" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktake_CalcTotals', "usp_processstocktake_calctotals"."stocktakeid", '@StocktakeID=' || coalesce($1::text, 'NULL') || ', ' || '@IsSystem=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/Stocktake_Cancel
+CREATE FUNCTION dbo."usp_processstocktake_cancel"("stocktakeid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktake_Cancel', "usp_processstocktake_cancel"."stocktakeid", '@StocktakeID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/Stocktake_Complete
+CREATE FUNCTION dbo."usp_processstocktake_complete"("stocktakeid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktake_Complete', "usp_processstocktake_complete"."stocktakeid", '@StocktakeID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/Stocktake_List
+CREATE TYPE dbo."usp_getstocktake_list_row" AS ("locationid" integer, "locationname" text, "stocktakeid" integer, "stocktakeref" text, "stocktaketypeid" integer, "stocktaketypename" text, "stocktakedate" date, "consignmentclientid" integer, "consignmentclientname" text, "stocktakestatusid" integer, "stocktakestatusname" text, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getstocktake_list"("locationid" integer DEFAULT NULL, "stocktakeref" text DEFAULT NULL, "stocktaketypeid" integer DEFAULT NULL, "datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocktakestatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktake_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."stocktakeid",
+           t."stocktakeref",
+           t."stocktaketypeid",
+           (SELECT x."stocktaketypename" FROM dbo."stocktaketype" x WHERE x."stocktaketypeid" = t."stocktaketypeid"),
+           t."stocktakedate",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."stocktakestatusid",
+           (SELECT x."stocktakestatusname" FROM dbo."stocktakestatus" x WHERE x."stocktakestatusid" = t."stocktakestatusid"),
+           t."trafficlightid"
+    FROM dbo."stocktake" t
+    WHERE ($1 IS NULL OR t."locationid" = $1)
+      AND ($3 IS NULL OR t."stocktaketypeid" = $3)
+      AND ($6 IS NULL OR t."consignmentclientid" = $6)
+    ORDER BY t."stocktakeid"
+$$;
+
+-- Silos/Stocktake_SimpleList
+CREATE TYPE dbo."usp_getstocktake_simplelist_row" AS ("stocktakeid" integer, "locationid" integer, "stocktakefullref" text, "stocktaketypeid" integer);
+CREATE FUNCTION dbo."usp_getstocktake_simplelist"("locationid" integer DEFAULT NULL, "stocktaketypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktake_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocktakeid",
+           t."locationid",
+           t."stocktakefullref",
+           t."stocktaketypeid"
+    FROM dbo."stocktake" t
+    WHERE ($1 IS NULL OR t."locationid" = $1)
+      AND ($2 IS NULL OR t."stocktaketypeid" = $2)
+    ORDER BY t."stocktakeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StocktakeAsset
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StocktakeAsset
+CREATE TYPE dbo."usp_getstocktakeasset_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientid" integer, "consignmentclientname" text, "hasmoduleserialno" boolean, "isassetmodelreq" boolean, "isbadgeclientreq" boolean, "iscompositemoduleserialnoreq" boolean, "islabelclientreq" boolean, "ismanufacturerserialnoreq" boolean, "ismoduleserialnoreq" boolean, "labelclientid" integer, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "modelgroupname" text, "moduleserialno" text, "servicecontractname" text, "stocktakeassetid" integer, "stocktakestocklocationid" integer, "stocktakeid" integer, "assetstatustrafficlightid" integer, "stocktakeitemstatusid" integer, "stocktakeitemstatustrafficlightid" integer, "servicecontractid" integer, "filerefid" integer, "isallfoundinassetaudit" boolean, "consignmentclientid" integer, "compositeownerclientname" text, "returnreasonname" text, "locationid" integer, "dispatchorderavailabletoprocessbyuid" integer, "dispatchorderid" integer, "dispatchorderno" integer, "isallinvalidasset" boolean, "isdispatchpalletassetwithresort" boolean, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getstocktakeasset"("stocktakeassetid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakeasset_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           t."assetserialno",
+           t."assetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."badgeclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."hasmoduleserialno",
+           t."isassetmodelreq",
+           t."isbadgeclientreq",
+           t."iscompositemoduleserialnoreq",
+           t."islabelclientreq",
+           t."ismanufacturerserialnoreq",
+           t."ismoduleserialnoreq",
+           t."labelclientid",
+           t."manufacturerid",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."modelgroupname",
+           t."moduleserialno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."stocktakeassetid",
+           t."stocktakestocklocationid",
+           t."stocktakeid",
+           t."assetstatustrafficlightid",
+           t."stocktakeitemstatusid",
+           t."stocktakeitemstatustrafficlightid",
+           t."servicecontractid",
+           t."filerefid",
+           t."isallfoundinassetaudit",
+           t."consignmentclientid",
+           t."compositeownerclientname",
+           t."returnreasonname",
+           t."locationid",
+           t."dispatchorderavailabletoprocessbyuid",
+           t."dispatchorderid",
+           t."dispatchorderno",
+           t."isallinvalidasset",
+           t."isdispatchpalletassetwithresort",
+           t."isgasregulator"
+    FROM dbo."stocktakeasset" t
+    WHERE ($1 IS NULL OR t."stocktakeassetid" = $1)
+    ORDER BY t."stocktakeassetid"
+$$;
+
+-- Silos/StocktakeAsset_FullList
+CREATE TYPE dbo."usp_getstocktakeasset_fulllist_row" AS ("addeddatetime" timestamp, "assetid" integer, "assetserialno" text, "compositestocktakeassetid" integer, "iscurrentuser" boolean, "isrecent" boolean, "stocktakeassetid" integer, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "stocktakeid" integer, "addedbyuserinitials" text, "assetmodelname" text, "assettypename" text, "consignmentclientname" text, "resortstocklayerstocklocationfullname" text, "hasnoresort" boolean, "hasresort" boolean, "expectedstocklayerstocklocationfullname" text, "stocktakeitemstatusid" integer, "filerefid" integer, "hasfilerefid" integer, "compositeownerclientname" text, "servicecontractname" text, "stocklocationid" integer, "stocktakestocklocationname" text, "dispatchorderno" integer, "isresortedtodispatchpallet" boolean, "isexpectedindispatchpallet" boolean, "isdispatchpallet" boolean, "isnotdispatchpallet" boolean, "isnotexpectedindispatchpallet" boolean, "isnotresortedtodispatchpallet" boolean, "expectedstocklocationid" integer, "resortstocklocationid" integer, "tempstocklocationfullname" text, "tempstocklocationid" integer);
+CREATE FUNCTION dbo."usp_getstocktakeasset_fulllist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, "stocktakeitemstatusid" integer DEFAULT NULL, "stocktakestocklocationname" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakeasset_fulllist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addeddatetime",
+           t."assetid",
+           t."assetserialno",
+           t."compositestocktakeassetid",
+           t."iscurrentuser",
+           t."isrecent",
+           t."stocktakeassetid",
+           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
+           t."stocktakestocklocationid",
+           t."trafficlightid",
+           t."stocktakeid",
+           t."addedbyuserinitials",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."resortstocklayerstocklocationfullname",
+           t."hasnoresort",
+           t."hasresort",
+           t."expectedstocklayerstocklocationfullname",
+           t."stocktakeitemstatusid",
+           t."filerefid",
+           t."hasfilerefid",
+           t."compositeownerclientname",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocktakestocklocationid"),
+           t."dispatchorderno",
+           t."isresortedtodispatchpallet",
+           t."isexpectedindispatchpallet",
+           t."isdispatchpallet",
+           t."isnotdispatchpallet",
+           t."isnotexpectedindispatchpallet",
+           t."isnotresortedtodispatchpallet",
+           t."expectedstocklocationid",
+           t."resortstocklocationid",
+           t."tempstocklocationfullname",
+           t."tempstocklocationid"
+    FROM dbo."stocktakeasset" t
+    ORDER BY t."stocktakeassetid"
+$$;
+
+-- Silos/StocktakeAsset_WebList
+CREATE TYPE dbo."usp_getstocktakeasset_weblist_row" AS ("assetserialno" text, "stocktakeassetid" integer, "webuid" integer);
+CREATE FUNCTION dbo."usp_getstocktakeasset_weblist"("webuid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakeasset_weblist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."stocktakeassetid",
+           t."webuid"
+    FROM dbo."stocktakeasset" t
+    ORDER BY t."stocktakeassetid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StocktakeAssetAudit
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StocktakeAssetAudit
+CREATE TYPE dbo."usp_getstocktakeassetaudit_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "expectedstocklayerstocklocationfullname" text, "resortstocklayerstocklocationfullname" text, "stocktakeassetauditid" integer, "stocktakeid" integer, "stocktakeitemstatusname" text, "trafficlightid" integer, "hasresort" boolean, "filerefid" integer, "hasfilerefid" integer, "expectedstocklocationid" integer, "resortstocklocationid" integer);
+CREATE FUNCTION dbo."usp_getstocktakeassetaudit"("stocktakeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakeassetaudit_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypename",
+           t."consignmentclientname",
+           t."expectedstocklayerstocklocationfullname",
+           t."resortstocklayerstocklocationfullname",
+           t."stocktakeassetauditid",
+           t."stocktakeid",
+           t."stocktakeitemstatusname",
+           t."trafficlightid",
+           t."hasresort",
+           t."filerefid",
+           t."hasfilerefid",
+           t."expectedstocklocationid",
+           t."resortstocklocationid"
+    FROM dbo."stocktakeassetaudit" t
+    WHERE ($1 IS NULL OR t."stocktakeid" = $1)
+    ORDER BY t."stocktakeassetauditid"
+$$;
+
+-- Silos/StocktakeAssetAudit_Commit
+CREATE FUNCTION dbo."usp_processstocktakeassetaudit_commit"("stocktakeid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktakeAssetAudit_Commit', NULL, '@StocktakeID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/StocktakeAssetAudit_InvalidImport
+CREATE TYPE dbo."usp_getstocktakeassetaudit_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "rowno" integer, "shorterrormessage" text, "stocktakeassetauditimportid" integer, "stocktakeid" integer);
+CREATE FUNCTION dbo."usp_getstocktakeassetaudit_invalidimport"("stocktakeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakeassetaudit_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."errormessage",
+           t."rowno",
+           t."shorterrormessage",
+           t."stocktakeassetauditimportid",
+           t."stocktakeid"
+    FROM dbo."stocktakeassetaudit" t
+    WHERE ($1 IS NULL OR t."stocktakeid" = $1)
+    ORDER BY t."stocktakeassetauditid"
+$$;
+
+-- Silos/StocktakeAssetAudit_ValidImport
+CREATE TYPE dbo."usp_getstocktakeassetaudit_validimport_row" AS ("assetserialno" text, "rowno" integer, "stocktakeassetauditimportid" integer, "stocktakeid" integer);
+CREATE FUNCTION dbo."usp_getstocktakeassetaudit_validimport"("stocktakeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakeassetaudit_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."rowno",
+           t."stocktakeassetauditimportid",
+           t."stocktakeid"
+    FROM dbo."stocktakeassetaudit" t
+    WHERE ($1 IS NULL OR t."stocktakeid" = $1)
+    ORDER BY t."stocktakeassetauditid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StocktakeAssetAuditImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StocktakeAssetAuditImport_Delete
+CREATE FUNCTION dbo."usp_processstocktakeassetauditimport_delete"("stocktakeid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."stocktakeassetauditimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."stocktakeid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktakeAssetAuditImport_Delete', NULL, '@StocktakeID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/StocktakeAssetAuditImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processstocktakeassetauditimport_deleteinvalid"("stocktakeid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."stocktakeassetauditimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."stocktakeid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktakeAssetAuditImport_DeleteInvalid', NULL, '@StocktakeID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/StocktakeAssetAuditImport_Validate
+CREATE FUNCTION dbo."usp_processstocktakeassetauditimport_validate"("stocktakeid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktakeAssetAuditImport_Validate', NULL, '@StocktakeID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StocktakeItem
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StocktakeItem
+CREATE TYPE dbo."usp_getstocktakeitem_row" AS ("stocklocationname" text, "stocktakeitemid" integer, "stocktakestocklocationid" integer, "stocklocationstocklocationname" text, "parenthandlingunitstocklocationname" text, "stocktakeitemstatusid" integer, "stocktakeitemstatusname" text, "trafficlightid" integer, "stocktakeid" integer);
+CREATE FUNCTION dbo."usp_getstocktakeitem"("stocktakeitemid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakeitem_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocklocationname",
+           t."stocktakeitemid",
+           t."stocktakestocklocationid",
+           t."stocklocationstocklocationname",
+           t."parenthandlingunitstocklocationname",
+           t."stocktakeitemstatusid",
+           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
+           t."trafficlightid",
+           t."stocktakeid"
+    FROM dbo."stocktakeitem" t
+    WHERE ($1 IS NULL OR t."stocktakeitemid" = $1)
+    ORDER BY t."stocktakeitemid"
+$$;
+
+-- Silos/StocktakeItem
+CREATE FUNCTION dbo."usp_savestocktakeitem"("stocklocationname" text DEFAULT NULL, INOUT "stocktakeitemid" integer DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL, "parenthandlingunitstocklocationname" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."stocktakeitem" AS t ("stocklocationname", "stocktakestocklocationid", "parenthandlingunitstocklocationname") VALUES ($1, $3, $4) RETURNING t."stocktakeitemid" INTO "usp_savestocktakeitem"."stocktakeitemid";
+    ELSE
+        UPDATE dbo."stocktakeitem" AS t SET "stocklocationname" = $1, "stocktakestocklocationid" = $3, "parenthandlingunitstocklocationname" = $4 WHERE t."stocktakeitemid" = $2;
+    END IF;
+END $$;
+
+-- Silos/StocktakeItem
+CREATE FUNCTION dbo."usp_deletestocktakeitem"("stocktakeitemid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."stocktakeitem" t WHERE t."stocktakeitemid" = $1;
+END $$;
+
+-- Silos/StocktakeItem_FullList
+CREATE TYPE dbo."usp_getstocktakeitem_fulllist_row" AS ("addeddatetime" timestamp, "compositestocktakeitemid" integer, "dispatchpalletstocklocationid" integer, "handlingunitstocklocationid" integer, "iscurrentuser" boolean, "isrecent" boolean, "stockcagestocklocationid" integer, "stocklocationname" text, "stocktakeitemid" integer, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "addedbyuserinitials" text, "parenthandlingunitstocklocationname" text, "stocklocationtypename" text, "expectedstocklocationstocklocationfullname" text, "ishandlingunit" boolean, "isnotdeliverypallet" boolean, "isstockcage" boolean, "isdispatchpallet" boolean, "canbedeleted" boolean, "stocktakeitemstatusid" integer, "stocktakeid" integer, "stocklocationstocklocationname" text, "isallnotpending" boolean, "isallpending" boolean);
+CREATE FUNCTION dbo."usp_getstocktakeitem_fulllist"()
+RETURNS SETOF dbo."usp_getstocktakeitem_fulllist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addeddatetime",
+           t."compositestocktakeitemid",
+           t."dispatchpalletstocklocationid",
+           t."handlingunitstocklocationid",
+           t."iscurrentuser",
+           t."isrecent",
+           t."stockcagestocklocationid",
+           t."stocklocationname",
+           t."stocktakeitemid",
+           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
+           t."stocktakestocklocationid",
+           t."trafficlightid",
+           t."addedbyuserinitials",
+           t."parenthandlingunitstocklocationname",
+           t."stocklocationtypename",
+           t."expectedstocklocationstocklocationfullname",
+           t."ishandlingunit",
+           t."isnotdeliverypallet",
+           t."isstockcage",
+           t."isdispatchpallet",
+           t."canbedeleted",
+           t."stocktakeitemstatusid",
+           t."stocktakeid",
+           t."stocklocationstocklocationname",
+           t."isallnotpending",
+           t."isallpending"
+    FROM dbo."stocktakeitem" t
+    ORDER BY t."stocktakeitemid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StocktakeItemStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StocktakeItemStatus
+CREATE TYPE dbo."usp_getstocktakeitemstatus_row" AS ("stocktakeitemstatusid" integer, "stocktakeitemstatusname" text, "trafficlightid" integer, "isuseroption" boolean, "isallasset" boolean, "isallitem" boolean);
+CREATE FUNCTION dbo."usp_getstocktakeitemstatus"("stocktakeitemstatusid" integer DEFAULT NULL, "isuseroption" boolean DEFAULT NULL, "isallasset" boolean DEFAULT NULL, "isallitem" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakeitemstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocktakeitemstatusid",
+           t."stocktakeitemstatusname",
+           t."trafficlightid",
+           t."isuseroption",
+           t."isallasset",
+           t."isallitem"
+    FROM dbo."stocktakeitemstatus" t
+    WHERE ($1 IS NULL OR t."stocktakeitemstatusid" = $1)
+    ORDER BY t."stocktakeitemstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StocktakeStatus
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StocktakeStatus
+CREATE TYPE dbo."usp_getstocktakestatus_row" AS ("stocktakestatusid" integer, "stocktakestatusname" text);
+CREATE FUNCTION dbo."usp_getstocktakestatus"()
+RETURNS SETOF dbo."usp_getstocktakestatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocktakestatusid",
+           t."stocktakestatusname"
+    FROM dbo."stocktakestatus" t
+    ORDER BY t."stocktakestatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StocktakeStockLocation
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StocktakeStockLocation
+CREATE TYPE dbo."usp_getstocktakestocklocation_row" AS ("haspending" boolean, "isassetaudit" boolean, "stocklocationname" text, "stocktakestocklocationid" integer, "stocklocationid" integer, "stocktakeid" integer, "locationid" integer, "stocktaketypeid" integer, "isdispatchpalletassetwithresort" boolean);
+CREATE FUNCTION dbo."usp_getstocktakestocklocation"("stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakestocklocation_row" LANGUAGE sql STABLE AS $$
+    SELECT t."haspending",
+           t."isassetaudit",
+           t."stocklocationname",
+           t."stocktakestocklocationid",
+           t."stocklocationid",
+           t."stocktakeid",
+           t."locationid",
+           t."stocktaketypeid",
+           t."isdispatchpalletassetwithresort"
+    FROM dbo."stocktakestocklocation" t
+    WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
+    ORDER BY t."stocktakestocklocationid"
+$$;
+
+-- Silos/StocktakeStockLocation
+CREATE FUNCTION dbo."usp_deletestocktakestocklocation"("stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."stocktakestocklocation" t WHERE t."stocktakestocklocationid" = $1;
+END $$;
+
+-- Silos/StocktakeStockLocation_Complete
+CREATE FUNCTION dbo."usp_processstocktakestocklocation_complete"("stocktakestocklocationid" integer DEFAULT NULL, "ynanswerid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    UPDATE dbo."stocktakestocklocation" AS t SET "ynanswerid" = coalesce($2, t."ynanswerid") WHERE t."stocktakestocklocationid" = $1;
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktakeStockLocation_Complete', "usp_processstocktakestocklocation_complete"."stocktakestocklocationid", '@StocktakeStockLocationID=' || coalesce($1::text, 'NULL') || ', ' || '@YNAnswerID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StocktakeStockLocation_DispatchPallet
+CREATE FUNCTION dbo."usp_savestocktakestocklocation_dispatchpallet"("stocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, INOUT "stocktakestocklocationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."stocktakestocklocation" AS t ("stocklocationname", "stocktakeid") VALUES ($1, $2) RETURNING t."stocktakestocklocationid" INTO "usp_savestocktakestocklocation_dispatchpallet"."stocktakestocklocationid";
+    ELSE
+        UPDATE dbo."stocktakestocklocation" AS t SET "stocklocationname" = $1, "stocktakeid" = $2 WHERE t."stocktakestocklocationid" = $3;
+    END IF;
+END $$;
+
+-- Silos/StocktakeStockLocation_DispatchPalletList
+CREATE TYPE dbo."usp_getstocktakestocklocation_dispatchpalletlist_row" AS ("stocktakeid" integer, "stocktakestocklocationid" integer, "completeddatetime" timestamp, "completedbyuserinitials" text, "expectedcount" integer, "originalcount" integer, "unexpectedcount" integer, "stocklocationname" text, "missingcount" integer, "isnotcomplete" boolean, "pendingcount" integer, "stocklocationid" integer, "stocktakestatusname" text, "trafficlightid" integer, "locationname" text);
+CREATE FUNCTION dbo."usp_getstocktakestocklocation_dispatchpalletlist"("stocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakestocklocation_dispatchpalletlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocktakeid",
+           t."stocktakestocklocationid",
+           t."completeddatetime",
+           t."completedbyuserinitials",
+           t."expectedcount",
+           t."originalcount",
+           t."unexpectedcount",
+           t."stocklocationname",
+           t."missingcount",
+           t."isnotcomplete",
+           t."pendingcount",
+           t."stocklocationid",
+           t."stocktakestatusname",
+           t."trafficlightid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid")
+    FROM dbo."stocktakestocklocation" t
+    WHERE ($1 IS NULL OR upper(t."stocklocationname") = upper($1))
+      AND ($2 IS NULL OR t."stocktakeid" = $2)
+    ORDER BY t."stocktakestocklocationid"
+$$;
+
+-- Silos/StocktakeStockLocation_HandlingUnit
+CREATE FUNCTION dbo."usp_processstocktakestocklocation_handlingunit"("handlingunitstocklocationid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktakeStockLocation_HandlingUnit', NULL, '@HandlingUnitStockLocationID=' || coalesce($1::text, 'NULL') || ', ' || '@StocktakeID=' || coalesce($2::text, 'NULL'));
+END $$;
+
+-- Silos/StocktakeStockLocation_SimpleList
+CREATE TYPE dbo."usp_getstocktakestocklocation_simplelist_row" AS ("stocklocationname" text, "stocktakestocklocationid" integer, "iscomplete" boolean, "stocktakeid" integer, "isinternal" boolean, "isnotcompleteorcancelled" boolean, "isstockcageassetwithresort" boolean);
+CREATE FUNCTION dbo."usp_getstocktakestocklocation_simplelist"("stocktakestocklocationid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isnotcompleteorcancelled" boolean DEFAULT NULL, "isstockcageassetwithresort" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakestocklocation_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocklocationname",
+           t."stocktakestocklocationid",
+           t."iscomplete",
+           t."stocktakeid",
+           t."isinternal",
+           t."isnotcompleteorcancelled",
+           t."isstockcageassetwithresort"
+    FROM dbo."stocktakestocklocation" t
+    WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
+      AND ($2 IS NULL OR t."stocktakeid" = $2)
+    ORDER BY t."stocktakestocklocationid"
+$$;
+
+-- Silos/StocktakeStockLocation_StockCage
+CREATE FUNCTION dbo."usp_savestocktakestocklocation_stockcage"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo."stocktakestocklocation" DEFAULT VALUES;
+END $$;
+
+-- Silos/StocktakeStockLocation_StockCageList
+CREATE TYPE dbo."usp_getstocktakestocklocation_stockcagelist_row" AS ("completedbyuserinitials" text, "completeddatetime" timestamp, "expectedcount" integer, "isnotcomplete" boolean, "missingcount" integer, "originalcount" integer, "pendingcount" integer, "stocklocationname" text, "stocktakeid" integer, "stocktakestatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "unexpectedcount" integer, "tempstockcagestocklocationid" integer, "tempstockcagestocklocationname" text, "locationname" text, "parentstocklocationfullname" text, "foundinassetauditcount" integer, "stocklocationid" integer);
+CREATE FUNCTION dbo."usp_getstocktakestocklocation_stockcagelist"("stocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakestocklocation_stockcagelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."completedbyuserinitials",
+           t."completeddatetime",
+           t."expectedcount",
+           t."isnotcomplete",
+           t."missingcount",
+           t."originalcount",
+           t."pendingcount",
+           t."stocklocationname",
+           t."stocktakeid",
+           t."stocktakestatusname",
+           t."stocktakestocklocationid",
+           t."trafficlightid",
+           t."unexpectedcount",
+           t."tempstockcagestocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tempstockcagestocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."parentstocklocationfullname",
+           t."foundinassetauditcount",
+           t."stocklocationid"
+    FROM dbo."stocktakestocklocation" t
+    WHERE ($1 IS NULL OR upper(t."stocklocationname") = upper($1))
+      AND ($2 IS NULL OR t."stocktakeid" = $2)
+    ORDER BY t."stocktakestocklocationid"
+$$;
+
+-- Silos/StocktakeStockLocation_StockLocation
+CREATE FUNCTION dbo."usp_savestocktakestocklocation_stocklocation"("stocklocationid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, INOUT "stocktakestocklocationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."stocktakestocklocation" AS t ("stocklocationid", "stocktakeid") VALUES ($1, $2) RETURNING t."stocktakestocklocationid" INTO "usp_savestocktakestocklocation_stocklocation"."stocktakestocklocationid";
+    ELSE
+        UPDATE dbo."stocktakestocklocation" AS t SET "stocklocationid" = $1, "stocktakeid" = $2 WHERE t."stocktakestocklocationid" = $3;
+    END IF;
+END $$;
+
+-- Silos/StocktakeStockLocation_StockLocationList
+CREATE TYPE dbo."usp_getstocktakestocklocation_stocklocationlist_row" AS ("completedbyuserinitials" text, "completeddatetime" timestamp, "expectedcount" integer, "isnotcomplete" boolean, "missingcount" integer, "originalcount" integer, "pendingcount" integer, "stocklocationid" integer, "stocktakeid" integer, "stocktakestatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "unexpectedcount" integer, "expectedindifferenthucount" integer, "expectedinunexpectedhucount" integer, "missingfromunexpectedhucount" integer, "missinginmissinghucount" integer, "pendinginunexpectedhucount" integer, "pendinginpendinghucount" integer);
+CREATE FUNCTION dbo."usp_getstocktakestocklocation_stocklocationlist"("stocktakeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakestocklocation_stocklocationlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."completedbyuserinitials",
+           t."completeddatetime",
+           t."expectedcount",
+           t."isnotcomplete",
+           t."missingcount",
+           t."originalcount",
+           t."pendingcount",
+           t."stocklocationid",
+           t."stocktakeid",
+           t."stocktakestatusname",
+           t."stocktakestocklocationid",
+           t."trafficlightid",
+           t."unexpectedcount",
+           t."expectedindifferenthucount",
+           t."expectedinunexpectedhucount",
+           t."missingfromunexpectedhucount",
+           t."missinginmissinghucount",
+           t."pendinginunexpectedhucount",
+           t."pendinginpendinghucount"
+    FROM dbo."stocktakestocklocation" t
+    WHERE ($1 IS NULL OR t."stocktakeid" = $1)
+    ORDER BY t."stocktakestocklocationid"
+$$;
+
+-- Silos/StocktakeStockLocation_StocktakeAssetCount
+CREATE TYPE dbo."usp_getstocktakestocklocation_stocktakeassetcount_row" AS ("pendingcount" integer, "stocktakestocklocationid" integer, "unexpectedcount" integer, "expectedcount" integer, "pendinginassetauditcount" integer, "foundinassetauditcount" integer, "expectedinvalidassetcount" integer, "pendinginvalidassetcount" integer);
+CREATE FUNCTION dbo."usp_getstocktakestocklocation_stocktakeassetcount"("stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakestocklocation_stocktakeassetcount_row" LANGUAGE sql STABLE AS $$
+    SELECT t."pendingcount",
+           t."stocktakestocklocationid",
+           t."unexpectedcount",
+           t."expectedcount",
+           t."pendinginassetauditcount",
+           t."foundinassetauditcount",
+           t."expectedinvalidassetcount",
+           t."pendinginvalidassetcount"
+    FROM dbo."stocktakestocklocation" t
+    WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
+    ORDER BY t."stocktakestocklocationid"
+$$;
+
+-- Silos/StocktakeStockLocation_StocktakeItemCount
+CREATE TYPE dbo."usp_getstocktakestocklocation_stocktakeitemcount_row" AS ("pendingdeliverypalletcount" integer, "pendingdispatchpalletcount" integer, "pendinghandlingunitcount" integer, "pendingstockcagecount" integer, "stocktakestocklocationid" integer, "unexpecteddeliverypalletcount" integer, "unexpecteddispatchpalletcount" integer, "unexpectedhandlingunitcount" integer, "unexpectedstockcagecount" integer, "expectedindifferenthucount" integer, "expectedinunexpectedhucount" integer, "pendinginunexpectedhucount" integer, "pendinginpendinghucount" integer, "expecteddeliverypalletcount" integer, "expecteddispatchpalletcount" integer, "expectedhandlingunitcount" integer, "expectedstockcagecount" integer);
+CREATE FUNCTION dbo."usp_getstocktakestocklocation_stocktakeitemcount"("stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakestocklocation_stocktakeitemcount_row" LANGUAGE sql STABLE AS $$
+    SELECT t."pendingdeliverypalletcount",
+           t."pendingdispatchpalletcount",
+           t."pendinghandlingunitcount",
+           t."pendingstockcagecount",
+           t."stocktakestocklocationid",
+           t."unexpecteddeliverypalletcount",
+           t."unexpecteddispatchpalletcount",
+           t."unexpectedhandlingunitcount",
+           t."unexpectedstockcagecount",
+           t."expectedindifferenthucount",
+           t."expectedinunexpectedhucount",
+           t."pendinginunexpectedhucount",
+           t."pendinginpendinghucount",
+           t."expecteddeliverypalletcount",
+           t."expecteddispatchpalletcount",
+           t."expectedhandlingunitcount",
+           t."expectedstockcagecount"
+    FROM dbo."stocktakestocklocation" t
+    WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
+    ORDER BY t."stocktakestocklocationid"
+$$;
+
+-- Silos/StocktakeStockLocation_TempStockCageStockLocationID
+CREATE TYPE dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid_row" AS ("layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocktakestocklocationid" integer);
+CREATE FUNCTION dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid"("stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."layercount",
+           t."parentstocklocationfullname",
+           t."stockcagestocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
+           t."stocktakestocklocationid"
+    FROM dbo."stocktakestocklocation" t
+    WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
+    ORDER BY t."stocktakestocklocationid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- StocktakeType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/StocktakeType
+CREATE TYPE dbo."usp_getstocktaketype_row" AS ("stocktaketypeid" integer, "stocktaketypename" text, "isstocklocation" boolean, "isnotassetaudit" boolean, "isassetaudit" boolean);
+CREATE FUNCTION dbo."usp_getstocktaketype"("stocktaketypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktaketype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."stocktaketypeid",
+           t."stocktaketypename",
+           t."isstocklocation",
+           t."isnotassetaudit",
+           t."isassetaudit"
+    FROM dbo."stocktaketype" t
+    WHERE ($1 IS NULL OR t."stocktaketypeid" = $1)
+    ORDER BY t."stocktaketypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- TemplateFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/TemplateFile
+CREATE TYPE dbo."usp_gettemplatefile_row" AS ("filerefid" integer, "lastupdatedtext" text, "templatedesc" text, "templatefileid" integer, "templatename" text, "filename" text, "filereffullname" text, "addedtext" text);
+CREATE FUNCTION dbo."usp_gettemplatefile"("templatefileid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_gettemplatefile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."filerefid",
+           t."lastupdatedtext",
+           t."templatedesc",
+           t."templatefileid",
+           t."templatename",
+           t."filename",
+           t."filereffullname",
+           t."addedtext"
+    FROM dbo."templatefile" t
+    WHERE ($1 IS NULL OR t."templatefileid" = $1)
+    ORDER BY t."templatefileid"
+$$;
+
+-- Silos/TemplateFile
+CREATE FUNCTION dbo."usp_savetemplatefile"("filerefid" integer DEFAULT NULL, "templatedesc" text DEFAULT NULL, INOUT "templatefileid" integer DEFAULT NULL, "templatename" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."templatefile" AS t ("filerefid", "templatedesc", "templatename") VALUES ($1, $2, $4) RETURNING t."templatefileid" INTO "usp_savetemplatefile"."templatefileid";
+    ELSE
+        UPDATE dbo."templatefile" AS t SET "filerefid" = $1, "templatedesc" = $2, "templatename" = $4 WHERE t."templatefileid" = $3;
+    END IF;
+END $$;
+
+-- Silos/TemplateFile
+CREATE FUNCTION dbo."usp_deletetemplatefile"("templatefileid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."templatefile" t WHERE t."templatefileid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- Title
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/Title
+CREATE TYPE dbo."usp_gettitle_row" AS ("titleid" integer, "titlename" text);
+CREATE FUNCTION dbo."usp_gettitle"()
+RETURNS SETOF dbo."usp_gettitle_row" LANGUAGE sql STABLE AS $$
+    SELECT t."titleid",
+           t."titlename"
+    FROM dbo."title" t
+    ORDER BY t."titleid"
+$$;
+
+-- Silos/Title
+CREATE FUNCTION dbo."usp_savetitle"(INOUT "titleid" integer DEFAULT NULL, "titlename" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo."title" AS t ("titlename") VALUES ($2) RETURNING t."titleid" INTO "usp_savetitle"."titleid";
+    ELSE
+        UPDATE dbo."title" AS t SET "titlename" = $2 WHERE t."titleid" = $1;
+    END IF;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- TrafficLight
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/TrafficLight
+CREATE TYPE dbo."usp_system_gettrafficlight_row" AS ("adminname" text, "backcolorhex" text, "forecolorhex" text, "isamber" boolean, "isblack" boolean, "isblue" boolean, "isbrown" boolean, "iscyan" boolean, "isdarkblue" boolean, "isdarkgrey" boolean, "isgreen" boolean, "isgrey" boolean, "isgreyedout" boolean, "islightpurple" boolean, "ispurple" boolean, "isred" boolean, "iswhite" boolean, "isyellow" boolean, "trafficlightid" integer, "trafficlightname" text, "isdarkbrown" boolean, "isdarkgreen" boolean, "isdarkpurple" boolean, "islightblue" boolean, "islightbrown" boolean, "islightcyan" boolean, "islightgreen" boolean, "islightturqouise" boolean, "ismagenta" boolean, "isorange" boolean, "ispaleblue" boolean, "ispink" boolean, "isroyalblue" boolean, "issalmon" boolean, "isteal" boolean, "isturquoise" boolean);
+CREATE FUNCTION dbo."usp_system_gettrafficlight"("trafficlightid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_system_gettrafficlight_row" LANGUAGE sql STABLE AS $$
+    SELECT t."adminname",
+           t."backcolorhex",
+           t."forecolorhex",
+           t."isamber",
+           t."isblack",
+           t."isblue",
+           t."isbrown",
+           t."iscyan",
+           t."isdarkblue",
+           t."isdarkgrey",
+           t."isgreen",
+           t."isgrey",
+           t."isgreyedout",
+           t."islightpurple",
+           t."ispurple",
+           t."isred",
+           t."iswhite",
+           t."isyellow",
+           t."trafficlightid",
+           t."trafficlightname",
+           t."isdarkbrown",
+           t."isdarkgreen",
+           t."isdarkpurple",
+           t."islightblue",
+           t."islightbrown",
+           t."islightcyan",
+           t."islightgreen",
+           t."islightturqouise",
+           t."ismagenta",
+           t."isorange",
+           t."ispaleblue",
+           t."ispink",
+           t."isroyalblue",
+           t."issalmon",
+           t."isteal",
+           t."isturquoise"
+    FROM dbo."trafficlight" t
+    WHERE ($1 IS NULL OR t."trafficlightid" = $1)
+    ORDER BY t."trafficlightid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- TwoFactorDevice
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/TwoFactorDevice_Overnight
+CREATE FUNCTION dbo."usp_system_processtwofactordevice_overnight"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessTwoFactorDevice_Overnight', NULL, NULL);
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- UndoDispatchApprovalImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/UndoDispatchApprovalImport_Delete
+CREATE FUNCTION dbo."usp_processundodispatchapprovalimport_delete"("dispatchorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."undodispatchapprovalimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."dispatchorderid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApprovalImport_Delete', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/UndoDispatchApprovalImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processundodispatchapprovalimport_deleteinvalid"()
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    NULL;  -- nothing the tables hold matches its parameters
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApprovalImport_DeleteInvalid', NULL, NULL);
+END $$;
+
+-- Silos/UndoDispatchApprovalImport_Validate
+CREATE FUNCTION dbo."usp_processundodispatchapprovalimport_validate"("dispatchorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApprovalImport_Validate', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- UndoDispatchApproval
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/UndoDispatchApproval_Commit
+CREATE FUNCTION dbo."usp_processundodispatchapproval_commit"("dispatchorderid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApproval_Commit', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/UndoDispatchApproval_InvalidImport
+CREATE TYPE dbo."usp_getundodispatchapproval_invalidimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text, "undodispatchapprovalimportid" integer);
+CREATE FUNCTION dbo."usp_getundodispatchapproval_invalidimport"("dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getundodispatchapproval_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."dispatchorderid",
+           t."errormessage",
+           t."rowno",
+           t."shorterrormessage",
+           t."undodispatchapprovalimportid"
+    FROM dbo."undodispatchapproval" t
+    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
+    ORDER BY t."undodispatchapprovalid"
+$$;
+
+-- Silos/UndoDispatchApproval_ValidImport
+CREATE TYPE dbo."usp_getundodispatchapproval_validimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "rowno" integer, "undodispatchapprovalimportid" integer);
+CREATE FUNCTION dbo."usp_getundodispatchapproval_validimport"("dispatchorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getundodispatchapproval_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."dispatchorderid",
+           t."rowno",
+           t."undodispatchapprovalimportid"
+    FROM dbo."undodispatchapproval" t
+    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
+    ORDER BY t."undodispatchapprovalid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- UndoRepatAssetActionImport
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/UndoRepatAssetActionImport_Delete
+CREATE FUNCTION dbo."usp_processundorepatassetactionimport_delete"("ownerclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."undorepatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."ownerclientid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetActionImport_Delete', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/UndoRepatAssetActionImport_DeleteInvalid
+CREATE FUNCTION dbo."usp_processundorepatassetactionimport_deleteinvalid"("ownerclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."undorepatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."ownerclientid" = $1);
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetActionImport_DeleteInvalid', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/UndoRepatAssetActionImport_Validate
+CREATE FUNCTION dbo."usp_processundorepatassetactionimport_validate"("ownerclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetActionImport_Validate', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- UndoRepatAssetAction
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/UndoRepatAssetAction_Commit
+CREATE FUNCTION dbo."usp_processundorepatassetaction_commit"("ownerclientid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetAction_Commit', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/UndoRepatAssetAction_InvalidImport
+CREATE TYPE dbo."usp_getundorepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "ownerclientid" integer, "rowno" integer, "shorterrormessage" text, "undorepatassetactionimportid" integer);
+CREATE FUNCTION dbo."usp_getundorepatassetaction_invalidimport"("ownerclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getundorepatassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."errormessage",
+           t."ownerclientid",
+           t."rowno",
+           t."shorterrormessage",
+           t."undorepatassetactionimportid"
+    FROM dbo."undorepatassetaction" t
+    WHERE ($1 IS NULL OR t."ownerclientid" = $1)
+    ORDER BY t."undorepatassetactionid"
+$$;
+
+-- Silos/UndoRepatAssetAction_ValidImport
+CREATE TYPE dbo."usp_getundorepatassetaction_validimport_row" AS ("assetserialno" text, "assetstatusname" text, "ownerclientid" integer, "repatassetdecisionname" text, "rowno" integer, "undorepatassetactionimportid" integer);
+CREATE FUNCTION dbo."usp_getundorepatassetaction_validimport"("ownerclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getundorepatassetaction_validimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."assetstatusname",
+           t."ownerclientid",
+           t."repatassetdecisionname",
+           t."rowno",
+           t."undorepatassetactionimportid"
+    FROM dbo."undorepatassetaction" t
+    WHERE ($1 IS NULL OR t."ownerclientid" = $1)
+    ORDER BY t."undorepatassetactionid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- VATRate
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/VATRate
+CREATE TYPE dbo."usp_getvatrate_row" AS ("fromdate" date, "iscurrent" boolean, "lastupdatedtext" text, "todate" date, "vatrate" numeric, "vatrateid" integer, "vattypeid" integer, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getvatrate"("vattypeid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getvatrate_row" LANGUAGE sql STABLE AS $$
+    SELECT t."fromdate",
+           t."iscurrent",
+           t."lastupdatedtext",
+           t."todate",
+           t."vatrate",
+           t."vatrateid",
+           t."vattypeid",
+           t."trafficlightid"
+    FROM dbo."vatrate" t
+    WHERE ($1 IS NULL OR t."vattypeid" = $1)
+    ORDER BY t."vatrateid"
+$$;
+
+-- Silos/VATRate
+CREATE FUNCTION dbo."usp_savevatrate"("fromdate" date DEFAULT NULL, "vatrate" numeric DEFAULT NULL, INOUT "vatrateid" integer DEFAULT NULL, "vattypeid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."vatrate" AS t ("fromdate", "vatrate", "vattypeid") VALUES ($1, $2, $4) RETURNING t."vatrateid" INTO "usp_savevatrate"."vatrateid";
+    ELSE
+        UPDATE dbo."vatrate" AS t SET "fromdate" = $1, "vatrate" = $2, "vattypeid" = $4 WHERE t."vatrateid" = $3;
+    END IF;
+END $$;
+
+-- Silos/VATRate
+CREATE FUNCTION dbo."usp_deletevatrate"("vatrateid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbo."vatrate" t WHERE t."vatrateid" = $1;
+END $$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- VATType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/VATType
+CREATE TYPE dbo."usp_getvattype_row" AS ("vattypeid" integer, "vattypename" text);
+CREATE FUNCTION dbo."usp_getvattype"()
+RETURNS SETOF dbo."usp_getvattype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."vattypeid",
+           t."vattypename"
+    FROM dbo."vattype" t
+    ORDER BY t."vattypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- WebsiteAction
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/WebsiteAction
+CREATE TYPE dbo."usp_system_getwebsiteaction_row" AS ("addedbyuserdisplayname" text, "addeddatetime" timestamp, "iswebsiteoffline" boolean);
+CREATE FUNCTION dbo."usp_system_getwebsiteaction"()
+RETURNS SETOF dbo."usp_system_getwebsiteaction_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedbyuserdisplayname",
+           t."addeddatetime",
+           t."iswebsiteoffline"
+    FROM dbo."websiteaction" t
+    ORDER BY t."websiteactionid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- WorkflowType
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/WorkflowType
+CREATE TYPE dbo."usp_getworkflowtype_row" AS ("workflowtypeid" integer, "workflowtypename" text, "isconsignmentasset" boolean, "isforeignasset" boolean, "isrepatasset" boolean);
+CREATE FUNCTION dbo."usp_getworkflowtype"()
+RETURNS SETOF dbo."usp_getworkflowtype_row" LANGUAGE sql STABLE AS $$
+    SELECT t."workflowtypeid",
+           t."workflowtypename",
+           t."isconsignmentasset",
+           t."isforeignasset",
+           t."isrepatasset"
+    FROM dbo."workflowtype" t
+    ORDER BY t."workflowtypeid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- YNAnswer
+-- ----------------------------------------------------------------------------------------------------
+
+-- Silos/YNAnswer_PassFail
+CREATE TYPE dbo."usp_getynanswer_passfail_row" AS ("ynanswerid" integer, "ynanswername" text);
+CREATE FUNCTION dbo."usp_getynanswer_passfail"()
+RETURNS SETOF dbo."usp_getynanswer_passfail_row" LANGUAGE sql STABLE AS $$
+    SELECT t."ynanswerid",
+           t."ynanswername"
+    FROM dbo."ynanswer" t
+    ORDER BY t."ynanswerid"
+$$;
+
+-- Silos/YNAnswer_YesNo
+CREATE TYPE dbo."usp_getynanswer_yesno_row" AS ("ynanswerid" integer, "ynanswername" text, "isno" boolean, "isyes" boolean);
+CREATE FUNCTION dbo."usp_getynanswer_yesno"()
+RETURNS SETOF dbo."usp_getynanswer_yesno_row" LANGUAGE sql STABLE AS $$
+    SELECT t."ynanswerid",
+           t."ynanswername",
+           t."isno",
+           t."isyes"
+    FROM dbo."ynanswer" t
+    ORDER BY t."ynanswerid"
+$$;
