@@ -161,7 +161,7 @@ Namespace Rendering
         End Sub
 
         ' Add text
-        Public Sub AddTextSection(text As String, Optional height? As Integer = Nothing, Optional alignment As AlignmentH = AlignmentH.MiddleLeft, Optional borders As AbstractBorderType = AbstractBorderType.None, Optional isBold As Boolean = False, Optional isUnderline As Boolean = False, Optional fontSize As Double? = Nothing, Optional fontColour As Color? = Nothing, Optional backColour As Color? = Nothing, Optional isHtml As Boolean = False, Optional pageBreakBefore As Boolean = False, Optional pageBreakAfter As Boolean = False, Optional leftPadding As Integer? = 0, Optional fontType As FontType? = Nothing, Optional spacerType As SpacerType = SpacerType.Short)
+        Public Sub AddTextSection(text As String, Optional height? As Integer = Nothing, Optional alignment As AlignmentH = AlignmentH.MiddleLeft, Optional borders As AbstractBorderType = AbstractBorderType.None, Optional isBold As Boolean = False, Optional isUnderline As Boolean = False, Optional fontSize As Double? = Nothing, Optional fontColour As Color? = Nothing, Optional backColour As Color? = Nothing, Optional isHtml As Boolean = False, Optional pageBreakBefore As Boolean = False, Optional pageBreakAfter As Boolean = False, Optional leftPadding As Integer? = 0, Optional fontType As FontType? = Nothing, Optional spacerType As SpacerType = SpacerType.Short, Optional MarginBottom As Integer? = Nothing)
             ' Null or empty text adds nothing, not even the spacer.
             If Not String.IsNullOrEmpty(text) Then
                 ' Text defaults to 8 point when no size is given.
@@ -205,8 +205,13 @@ Namespace Rendering
                 ' leftPadding must hold a value; passing Nothing explicitly makes .Value throw.
                 Dim section As New TextSection(_PageType, textItem, leftPadding.Value, height, borders, Nothing, isHtml, pageBreakBefore, pageBreakAfter)
 
-                ' Add section
-                AddSection(section, spacerType)
+                ' Add section; a bottom margin replaces the spacer with a gap of that height.
+                If MarginBottom.HasValue Then
+                    AddSection(section, SpacerType.None)
+                    AddVerticalSpacerSection(height:=MarginBottom)
+                Else
+                    AddSection(section, spacerType)
+                End If
             End If
         End Sub
 

@@ -59,6 +59,11 @@ Namespace Sections
         Private _titleGroupIndex As Integer?
         Private _groupByIndex As Integer?
         Private ReadOnly _keepTogether As Boolean
+        Private ReadOnly _borderWhenGrouped As Boolean = True
+        Private ReadOnly _repeatHeaderRowEachPage As Boolean = True
+        Private ReadOnly _groupByTotals As Boolean
+        Private ReadOnly _useGroupBackColours As Boolean = True
+        Private ReadOnly _applyBorderToBlankCell As Boolean = True
 
         ''' <summary>
         ''' True for a missing table as well as a table with zero rows.
@@ -86,9 +91,19 @@ Namespace Sections
                        Optional hasTrafficLightID As Boolean = False,
                        Optional emptyGridMessage As String = Nothing,
                        Optional hasFooter As Boolean = False,
-                       Optional keepTogether As Boolean = False)
+                       Optional keepTogether As Boolean = False,
+                       Optional borderWhenGrouped As Boolean = True,
+                       Optional repeatHeaderRowEachPage As Boolean = True,
+                       Optional itemLimit As Integer? = Nothing,
+                       Optional groupByTotals As Boolean = False,
+                       Optional useGroupBackColours As Boolean = True,
+                       Optional applyBorderToBlankCell As Boolean = True)
 
             _pageType = pageType
+            ' An item limit keeps only the first rows of the data, e.g. 10 of 25.
+            If itemLimit.HasValue AndAlso dataSource IsNot Nothing AndAlso dataSource.Rows.Count > itemLimit.Value Then
+                dataSource = If(itemLimit.Value > 0, dataSource.AsEnumerable.Take(itemLimit.Value).CopyToDataTable, dataSource.Clone)
+            End If
             _report = New BaseReport(_pageType, dataSource, "Report")
             _columns = New List(Of GridColumnModel)()
             _detailColumns = New List(Of GridColumnModel)()
@@ -141,6 +156,11 @@ Namespace Sections
             _hasFooter = hasFooter
 
             _keepTogether = keepTogether
+            _borderWhenGrouped = borderWhenGrouped
+            _repeatHeaderRowEachPage = repeatHeaderRowEachPage
+            _groupByTotals = groupByTotals
+            _useGroupBackColours = useGroupBackColours
+            _applyBorderToBlankCell = applyBorderToBlankCell
 
         End Sub
 
@@ -190,7 +210,11 @@ Namespace Sections
                              Optional headerAlignment As AlignmentH? = Nothing,
                              Optional isCheckBox As Boolean = False,
                              Optional hasIndent As Boolean = False,
-                             Optional hasMultilinePadding As Boolean = False)
+                             Optional hasMultilinePadding As Boolean = False,
+                             Optional showTotal As Boolean = False)
+
+            ' showTotal turns the grid's total row (footer) on.
+            If showTotal Then _hasFooter = True
 
             Dim column = New GridColumnModel()
 
@@ -593,6 +617,13 @@ Namespace Sections
 
         End Function
 
+        ''' <summary>
+        ''' The section itself, for adding to a report from inside a With block.
+        ''' </summary>
+        Public Function ToSection() As IReportSection
+            Return Me
+        End Function
+
         Private Sub CreateTableHeader()
 
             Dim counter As Integer
@@ -608,8 +639,8 @@ Namespace Sections
                 Dim firstColumn = _titleGroupColumns.FirstOrDefault
 
                 headerSection = New GroupHeaderSection With {.Height = Telerik.Reporting.Drawing.Unit.Pixel(_rowHeight)}
-                headerSection.Style.BackgroundColor = firstColumn.Data.Presentation.BackColor
-                _internalReportHelper.SetBorders(headerSection.Style, _borders, New List(Of AbstractBorderType)({AbstractBorderType.Outer, AbstractBorderType.All, AbstractBorderType.OuterAndHorizontal}), New List(Of ConSts.BorderType)({ConSts.BorderType.All}), Nothing)
+                If _useGroupBackColours Then headerSection.Style.BackgroundColor = firstColumn.Data.Presentation.BackColor
+                If _borderWhenGrouped Then _internalReportHelper.SetBorders(headerSection.Style, _borders, New List(Of AbstractBorderType)({AbstractBorderType.Outer, AbstractBorderType.All, AbstractBorderType.OuterAndHorizontal}), New List(Of ConSts.BorderType)({ConSts.BorderType.All}), Nothing)
 
                 For Each gridColumn In _titleGroupColumns
 
@@ -648,8 +679,8 @@ Namespace Sections
                 Dim firstColumn = _groupByColumns.FirstOrDefault
 
                 headerSection = New GroupHeaderSection With {.Height = Telerik.Reporting.Drawing.Unit.Pixel(_rowHeight)}
-                headerSection.Style.BackgroundColor = firstColumn.Data.Presentation.BackColor
-                _internalReportHelper.SetBorders(headerSection.Style, _borders, New List(Of AbstractBorderType)({AbstractBorderType.Outer, AbstractBorderType.All, AbstractBorderType.OuterAndHorizontal}), New List(Of ConSts.BorderType)({ConSts.BorderType.All}), Nothing)
+                If _useGroupBackColours Then headerSection.Style.BackgroundColor = firstColumn.Data.Presentation.BackColor
+                If _borderWhenGrouped Then _internalReportHelper.SetBorders(headerSection.Style, _borders, New List(Of AbstractBorderType)({AbstractBorderType.Outer, AbstractBorderType.All, AbstractBorderType.OuterAndHorizontal}), New List(Of ConSts.BorderType)({ConSts.BorderType.All}), Nothing)
 
                 For Each gridColumn In _groupByColumns
 
@@ -738,7 +769,7 @@ Namespace Sections
                 ' the rows.
                 _report.Groups.Add(New Telerik.Reporting.Group)
                 _report.Groups.Last.GroupHeader = headerSection
-                CType(_report.Groups.Last.GroupHeader, Telerik.Reporting.GroupSection).PrintOnEveryPage = True
+                CType(_report.Groups.Last.GroupHeader, Telerik.Reporting.GroupSection).PrintOnEveryPage = _repeatHeaderRowEachPage
             End If
 
 
@@ -888,7 +919,10 @@ Namespace Sections
                         Next
                     End If
 
-                    _internalReportHelper.SetBorders(textbox.Style, _borders, New List(Of AbstractBorderType)({AbstractBorderType.VerticalLines, AbstractBorderType.All}), textBorderToTypes, Nothing)
+                    ' A blank static cell (e.g. AddBlankColumn) gets no borders when applyBorderToBlankCell is off.
+                    If _applyBorderToBlankCell OrElse col.Text Is Nothing OrElse Not String.IsNullOrEmpty(col.Text.Value) Then
+                        _internalReportHelper.SetBorders(textbox.Style, _borders, New List(Of AbstractBorderType)({AbstractBorderType.VerticalLines, AbstractBorderType.All}), textBorderToTypes, Nothing)
+                    End If
 
                     If col.Text IsNot Nothing Then
                         _internalReportHelper.ApplyConditionalFormatting(textbox.ConditionalFormatting, col.Text.ConditionalFormattingRules, ExpressionType.BoundData)
@@ -1085,6 +1119,11 @@ Namespace Sections
                 }.Contains(_borders) Then
 
                 _report.Groups.Last.GroupFooter = footerSection
+
+                ' Group totals: the same footer also closes each group-by group.
+                If _groupByTotals AndAlso _groupByIndex.HasValue AndAlso _report.Groups(_groupByIndex.Value) IsNot _report.Groups.Last Then
+                    _report.Groups(_groupByIndex.Value).GroupFooter = footerSection
+                End If
 
             End If
 

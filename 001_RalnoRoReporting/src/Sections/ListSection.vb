@@ -29,6 +29,9 @@ Namespace Sections
         Private ReadOnly _captionBorderType As BorderType
         Private ReadOnly _borderType As BorderType
         Private ReadOnly _isKeepTogether As Boolean
+        Private ReadOnly _shaded As Boolean
+        Private ReadOnly _allowWordWrap As Boolean = True
+        Private ReadOnly _borderBottomThickness As Integer?
 
         Private _disposedValue As Boolean ' To detect redundant calls
 
@@ -62,8 +65,12 @@ Namespace Sections
         ''' </summary>
         Public Sub New(ByVal pageType As PageType, Optional ByVal dataSource As DataTable = Nothing, Optional ByVal dataRow As DataRow = Nothing, Optional ByVal rowHeight As Integer? = 20,
                        Optional ByVal hasOutlineBorder As Boolean = False, Optional ByVal isHtml As Boolean = False, Optional ByVal fontSize As Double = 8,
-                       Optional ByVal captionBorderType As BorderType = BorderType.None, Optional ByVal borderType As BorderType = BorderType.None, Optional ByVal isNotKeepTogether As Boolean = False)
+                       Optional ByVal captionBorderType As BorderType = BorderType.None, Optional ByVal borderType As BorderType = BorderType.None, Optional ByVal isNotKeepTogether As Boolean = False,
+                       Optional ByVal shaded As Boolean = False, Optional ByVal allowWordWrap As Boolean = True, Optional ByVal BorderBottomThickness As Integer? = Nothing)
             _pageType = pageType
+            _shaded = shaded
+            _allowWordWrap = allowWordWrap
+            _borderBottomThickness = BorderBottomThickness
 
             If dataSource IsNot Nothing Then
                 _dataSource = dataSource
@@ -170,7 +177,7 @@ Namespace Sections
                     _combinedColumnWidth += _listSectionColumn._rightPadding
                 End If
 
-                Dim _columnHeight As Integer = 0
+                Dim _columnHeight As Integer = _listSectionColumn._topOffset
                 For Each _listDataItem As ListDataItem In _listSectionColumn._dataItems
                     If _listDataItem.Height Is Nothing Then
                         ' A row without its own height uses the section row height times its span,
@@ -206,6 +213,13 @@ Namespace Sections
                 _valuePanel.Style.BorderWidth.Left = New Unit(1)
             End If
 
+            ' Shaded lists take the grid shading colour; a bottom border thickness draws a solid line under the list.
+            If _shaded Then _valuePanel.Style.BackgroundColor = GridDefaults.ROWALTERNATECOLOR
+            If _borderBottomThickness.HasValue Then
+                _valuePanel.Style.BorderStyle.Bottom = Telerik.Reporting.Drawing.BorderType.Solid
+                _valuePanel.Style.BorderWidth.Bottom = Unit.Pixel(_borderBottomThickness.Value)
+            End If
+
             _detailSection.Items.Add(_valuePanel)
 
             _detailSection.Height = Unit.Pixel(_maxColumnHeight)
@@ -219,14 +233,22 @@ Namespace Sections
             Return Render()
         End Function
 
-        Public Function NewColumn(Optional ByVal captionWidth As Integer = 100, Optional ByVal dataWidth As Integer? = Nothing, Optional ByVal leftPadding As Integer? = 0, Optional ByVal rightPadding As Integer? = 30, Optional ByVal fontSize As Double? = Nothing, Optional ByVal captionBorderType As BorderType? = Nothing, Optional ByVal borderType As BorderType? = Nothing) As ListSectionColumn
+        Public Function NewColumn(Optional ByVal captionWidth As Integer = 100, Optional ByVal dataWidth As Integer? = Nothing, Optional ByVal leftPadding As Integer? = 0, Optional ByVal rightPadding As Integer? = 30, Optional ByVal fontSize As Double? = Nothing, Optional ByVal captionBorderType As BorderType? = Nothing, Optional ByVal borderType As BorderType? = Nothing, Optional ByVal topOffset As Integer = 0) As ListSectionColumn
             ' Border types left unset on a column inherit the section defaults.
             If captionBorderType Is Nothing Then captionBorderType = _captionBorderType
             If borderType Is Nothing Then borderType = _borderType
 
             Dim _listSectionColumn As New ListSectionColumn(captionWidth, dataWidth, leftPadding, rightPadding, fontSize, _dataSource, captionBorderType, borderType)
+            _listSectionColumn._topOffset = topOffset
             AddColumn(_listSectionColumn)
             Return _listSectionColumn
+        End Function
+
+        ''' <summary>
+        ''' The section itself, for adding to a report from inside a With block.
+        ''' </summary>
+        Public Function ToSection() As IReportSection
+            Return Me
         End Function
 
         Private Sub RenderHeader(ByVal panel As Telerik.Reporting.Panel, ByVal width As Integer)
@@ -249,7 +271,7 @@ Namespace Sections
 
         Private Sub RenderColumn(ByVal panel As Telerik.Reporting.Panel, ByVal listSectionColumn As ListSectionColumn, ByVal horizontalStartPosition As Integer)
             Dim _itemNumber As Integer = 1
-            Dim _topPosition As Integer = Me._topPosition
+            Dim _topPosition As Integer = Me._topPosition + listSectionColumn._topOffset
             'Render the column
             For Each _listDataItem As ListDataItem In listSectionColumn._dataItems
                 'set the default height, if necessary
@@ -312,6 +334,8 @@ Namespace Sections
                     Dim _dataTextbox = _reportHelper.CreateTextBox(_expression, listSectionColumn._dataWidth, _presentationItem, _name, _format, leftPosition:=_horizontalStartPosition, topPosition:=_topPosition, suppressIncrementingTop:=False, Height:=_listDataItem.Height * _listDataItem.RowSpan)
                     'Set the borders
                     _dataTextbox.KeepTogether = _isKeepTogether
+                    ' Without word wrap the value keeps to its row height instead of growing.
+                    If Not _allowWordWrap Then _dataTextbox.CanGrow = False
                     _reportHelper.SetBorders(_dataTextbox.Style, _presentationItem.BorderType)
                     'Apply the conditional formatting
                     If _listDataItem.Data IsNot Nothing Then _reportHelper.ApplyConditionalFormatting(_dataTextbox.ConditionalFormatting, _listDataItem.Data.ConditionalFormattingRules, ExpressionType.AggregatedSum)

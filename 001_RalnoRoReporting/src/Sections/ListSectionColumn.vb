@@ -17,6 +17,7 @@ Namespace Sections
         Friend _rightPadding As Integer
         Friend _fontSize As Double?
         Friend _dataSource As DataTable
+        Friend _topOffset As Integer
         Private ReadOnly _captionBorderType As BorderType?
         Private ReadOnly _borderType As BorderType?
 

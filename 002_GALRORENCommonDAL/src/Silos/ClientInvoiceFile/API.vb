@@ -157,7 +157,7 @@ Public Class API
         End Try
     End Function
 
-    Public Function Save(ClientInvoiceFileID As Integer?, ClientInvoiceID As Integer?, FileRefID As Integer?, IsClientVisible As Boolean, IsInvoice As Boolean, IsStatement As Boolean, Optional ClientID As Integer? = Nothing) As ProcResult
+    Public Function Save(ClientInvoiceFileID As Integer?, ClientInvoiceID As Integer?, FileRefID As Integer?, Optional IsClientVisible As Boolean = False, Optional IsInvoice As Boolean = False, Optional IsStatement As Boolean = False, Optional ClientID As Integer? = Nothing, Optional IsPDFFile As Boolean = False, Optional IsCSVFile As Boolean = False, Optional IsAttachment As Boolean = False) As ProcResult
         Dim params As New List(Of SqlParameter)
         Dim sp_name As String = Nothing
 
@@ -172,6 +172,9 @@ Public Class API
             params.Add(ParameterHelper.CreateParameter("IsClientVisible", SqlDbType.Bit, ParameterDirection.Input, IsClientVisible))
             params.Add(ParameterHelper.CreateParameter("IsInvoice", SqlDbType.Bit, ParameterDirection.Input, IsInvoice))
             params.Add(ParameterHelper.CreateParameter("IsStatement", SqlDbType.Bit, ParameterDirection.Input, IsStatement))
+            params.Add(ParameterHelper.CreateParameter("IsPDFFile", SqlDbType.Bit, ParameterDirection.Input, IsPDFFile))
+            params.Add(ParameterHelper.CreateParameter("IsCSVFile", SqlDbType.Bit, ParameterDirection.Input, IsCSVFile))
+            params.Add(ParameterHelper.CreateParameter("IsAttachment", SqlDbType.Bit, ParameterDirection.Input, IsAttachment))
 
             Dim proc As New ProcResult() With {
                 .ProcName = "usp_SaveClientInvoiceFile",

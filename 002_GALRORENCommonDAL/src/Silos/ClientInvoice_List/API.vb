@@ -30,9 +30,9 @@ Public Class API
     ''' <summary>
     ''' The date ranges and status are sent to the procedure and must match a cached entry exactly; the other filters are narrowed in memory by ApplyLinq.
     ''' </summary>
-    Public Function [Get](Optional InvoiceDateFrom As Date? = Nothing, Optional InvoiceDateTo As Date? = Nothing, Optional StatementDateFrom As Date? = Nothing, Optional StatementDateTo As Date? = Nothing, Optional ClientID As Integer? = Nothing, Optional ClientInvoiceGroupID As Integer? = Nothing, Optional ClientInvoiceGroupTypeID As Integer? = Nothing, Optional InvoiceTypeID As Integer? = Nothing, Optional SalesOrderID As Integer? = Nothing, Optional InvoiceRef As String = Nothing, Optional FilterInvoiceStatusID As Integer? = Nothing) As CacheItem
+    Public Function [Get](Optional InvoiceDateFrom As Date? = Nothing, Optional InvoiceDateTo As Date? = Nothing, Optional StatementDateFrom As Date? = Nothing, Optional StatementDateTo As Date? = Nothing, Optional ClientID As Integer? = Nothing, Optional ClientInvoiceGroupID As Integer? = Nothing, Optional ClientInvoiceGroupTypeID As Integer? = Nothing, Optional InvoiceTypeID As Integer? = Nothing, Optional SalesOrderID As Integer? = Nothing, Optional InvoiceRef As String = Nothing, Optional FilterInvoiceStatusID As Integer? = Nothing, Optional InvoiceFromDate As Date? = Nothing, Optional InvoiceToDate As Date? = Nothing, Optional DivisionID As Integer? = Nothing, Optional ClientCostCentreID As Integer? = Nothing, Optional NotInClientInvoiceFileTypeID As Integer? = Nothing, Optional ClientInvoiceFileTypeID As Integer? = Nothing, Optional FilterList As String = Nothing, Optional MaxQueryTimeoutSeconds As Integer? = Nothing) As CacheItem
 
-        Dim retObj As New CacheItem(InvoiceDateFrom, InvoiceDateTo, StatementDateFrom, StatementDateTo, ClientID, ClientInvoiceGroupID, ClientInvoiceGroupTypeID, InvoiceTypeID, SalesOrderID, InvoiceRef, FilterInvoiceStatusID)
+        Dim retObj As New CacheItem(InvoiceDateFrom, InvoiceDateTo, StatementDateFrom, StatementDateTo, ClientID, ClientInvoiceGroupID, ClientInvoiceGroupTypeID, InvoiceTypeID, SalesOrderID, InvoiceRef, FilterInvoiceStatusID) With {.InvoiceFromDate = InvoiceFromDate, .InvoiceToDate = InvoiceToDate, .DivisionID = DivisionID, .ClientCostCentreID = ClientCostCentreID, .NotInClientInvoiceFileTypeID = NotInClientInvoiceFileTypeID, .ClientInvoiceFileTypeID = ClientInvoiceFileTypeID, .FilterList = FilterList}
         retObj.ProcName = "usp_GetClientInvoice_List"
         retObj.RootName = "ClientInvoice_List"
         retObj.RootDisplayName = "ClientInvoice_List"
@@ -47,6 +47,7 @@ Public Class API
             Next
 
             For Each item In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime)
+                If Not (GeneralHelpers.ExactMatch(item.InvoiceFromDate, InvoiceFromDate) AndAlso GeneralHelpers.ExactMatch(item.InvoiceToDate, InvoiceToDate) AndAlso GeneralHelpers.ExactMatch(item.DivisionID, DivisionID) AndAlso GeneralHelpers.ExactMatch(item.ClientCostCentreID, ClientCostCentreID) AndAlso GeneralHelpers.ExactMatch(item.NotInClientInvoiceFileTypeID, NotInClientInvoiceFileTypeID) AndAlso GeneralHelpers.ExactMatch(item.ClientInvoiceFileTypeID, ClientInvoiceFileTypeID) AndAlso GeneralHelpers.ExactMatch(item.FilterList, FilterList)) Then Continue For
                 If item.IsMaxRows Then
                     If Not (GeneralHelpers.ExactMatch(item.InvoiceDateFrom, InvoiceDateFrom) AndAlso
                             GeneralHelpers.ExactMatch(item.InvoiceDateTo, InvoiceDateTo) AndAlso
@@ -84,6 +85,8 @@ Public Class API
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
                 retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21697)
+                ' A caller's MaxQueryTimeoutSeconds caps the configured timeout.
+                If MaxQueryTimeoutSeconds IsNot Nothing AndAlso retObj.QueryTimeout > MaxQueryTimeoutSeconds Then retObj.QueryTimeout = MaxQueryTimeoutSeconds.Value
                 retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21697)
                 retObj.MaxRows = APSV.DataLayer.GetMaxRows(21697)
 

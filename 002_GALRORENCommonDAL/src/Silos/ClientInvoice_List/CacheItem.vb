@@ -23,7 +23,14 @@ Namespace Silos.ClientInvoice_List
          CreateParameter("InvoiceTypeID", SqlDbType.Int, ParameterDirection.Input, InvoiceTypeID),
          CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, SalesOrderID),
          CreateParameter("InvoiceRef", SqlDbType.VarChar, ParameterDirection.Input, InvoiceRef),
-         CreateParameter("FilterInvoiceStatusID", SqlDbType.Int, ParameterDirection.Input, FilterInvoiceStatusID)
+         CreateParameter("FilterInvoiceStatusID", SqlDbType.Int, ParameterDirection.Input, FilterInvoiceStatusID),
+         CreateParameter("InvoiceFromDate", SqlDbType.Date, ParameterDirection.Input, InvoiceFromDate),
+         CreateParameter("InvoiceToDate", SqlDbType.Date, ParameterDirection.Input, InvoiceToDate),
+         CreateParameter("DivisionID", SqlDbType.Int, ParameterDirection.Input, DivisionID),
+         CreateParameter("ClientCostCentreID", SqlDbType.Int, ParameterDirection.Input, ClientCostCentreID),
+         CreateParameter("NotInClientInvoiceFileTypeID", SqlDbType.Int, ParameterDirection.Input, NotInClientInvoiceFileTypeID),
+         CreateParameter("ClientInvoiceFileTypeID", SqlDbType.Int, ParameterDirection.Input, ClientInvoiceFileTypeID),
+         CreateParameter("FilterList", SqlDbType.VarChar, ParameterDirection.Input, FilterList)
              }
       End Get
     End Property
@@ -50,6 +57,13 @@ Namespace Silos.ClientInvoice_List
     Public Property SalesOrderID As Integer?
     Public Property InvoiceRef As String
     Public Property FilterInvoiceStatusID As Integer?
+    Public Property InvoiceFromDate As Date?
+    Public Property InvoiceToDate As Date?
+    Public Property DivisionID As Integer?
+    Public Property ClientCostCentreID As Integer?
+    Public Property NotInClientInvoiceFileTypeID As Integer?
+    Public Property ClientInvoiceFileTypeID As Integer?
+    Public Property FilterList As String
 
     Public Sub New()
     End Sub

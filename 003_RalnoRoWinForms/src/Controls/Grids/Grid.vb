@@ -17,12 +17,13 @@ Namespace Controls.Grids
         Private ReadOnly _columnsType As Type
         Private _columns As New List(Of GridColumn)
 
-        Public Event GridChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Public Event ButtonClick(ByVal sender As Object, ByVal columnName As String)
-        Public Event RowClick(ByVal sender As Object, ByVal e As EventArgs)
-        Public Event RowDoubleClick(ByVal sender As Object, ByVal e As EventArgs)
-        Public Event CellValueChanged(ByVal sender As Object, ByVal columnName As String)
-        Public Event CellEditorInitialised(ByVal sender As Object, ByVal columnName As String)
+        ' The screens' handlers take the row (and the column) the event is about.
+        Public Event GridChanged(ByVal sender As Object, ByVal row As GridRow)
+        Public Event ButtonClick(ByVal sender As Object, ByVal buttonName As String, ByVal row As GridRow)
+        Public Event RowClick(ByVal sender As Object, ByVal column As GridColumn, ByVal row As GridRow)
+        Public Event RowDoubleClick(ByVal sender As Object, ByVal row As GridRow)
+        Public Event CellValueChanged(ByVal sender As Object, ByVal column As GridColumn, ByVal row As GridRow)
+        Public Event CellEditorInitialised(ByVal sender As Object, ByVal column As GridColumn, ByVal row As GridRow)
 
         Public Sub New(name As String, columnsType As Type, Optional keyColumnName As String = Nothing, Optional designPermissionType As PermissionType? = Nothing,
                        Optional isInsertable As Boolean = False, Optional isDeletable As Boolean = False, Optional isSortable As Boolean = True,
@@ -39,10 +40,10 @@ Namespace Controls.Grids
             If designPermissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = designPermissionType.Value
             If Not String.IsNullOrEmpty(securityGroup) Then ControlPermissionHelper.SecurityGroup = securityGroup
             AddHandler TelerikGrid.CellValueChanged, AddressOf TelerikGrid_CellValueChanged
-            AddHandler TelerikGrid.CommandCellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent ButtonClick(Me, e.ColumnName)
-            AddHandler TelerikGrid.CellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowClick(Me, e)
-            AddHandler TelerikGrid.CellDoubleClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowDoubleClick(Me, e)
-            AddHandler TelerikGrid.GridControl.EditingControlShowing, Sub(s, e) RaiseEvent CellEditorInitialised(Me, TelerikGrid.GridControl.CurrentCell.OwningColumn.Name)
+            AddHandler TelerikGrid.CommandCellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent ButtonClick(Me, e.ColumnName, New GridRow(Me, e.RowIndex))
+            AddHandler TelerikGrid.CellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowClick(Me, FindColumn(e.ColumnName), New GridRow(Me, e.RowIndex))
+            AddHandler TelerikGrid.CellDoubleClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowDoubleClick(Me, New GridRow(Me, e.RowIndex))
+            AddHandler TelerikGrid.GridControl.EditingControlShowing, Sub(s, e) RaiseEvent CellEditorInitialised(Me, FindColumn(TelerikGrid.GridControl.CurrentCell.OwningColumn.Name), New GridRow(Me, TelerikGrid.GridControl.CurrentCell.RowIndex))
         End Sub
 
         Friend Overrides ReadOnly Property TelerikControl As Telerik.WinControls.RadControl
@@ -66,6 +67,11 @@ Namespace Controls.Grids
                 Return _columns
             End Get
         End Property
+
+        ''' <summary>The column of the given name, Nothing if the grid has none.</summary>
+        Public Function FindColumn(columnName As String) As GridColumn
+            Return _columns.FirstOrDefault(Function(c) c.ColumnName = columnName)
+        End Function
 
         Public ReadOnly Property HasError As Boolean
             Get
@@ -173,9 +179,10 @@ Namespace Controls.Grids
         Public Sub DeleteCurrentRow()
             Dim row = CurrentRow?.DataRow
             If row Is Nothing Then Exit Sub
+            Dim current = CurrentRow
             row.Delete()
             IsDirty = True
-            RaiseEvent GridChanged(Me, EventArgs.Empty)
+            RaiseEvent GridChanged(Me, current)
         End Sub
 
         Public Sub RepaintCurrentRow()
@@ -205,8 +212,9 @@ Namespace Controls.Grids
         Private Sub TelerikGrid_CellValueChanged(sender As Object, e As GridViewCellEventArgs)
             If Settings.WFSV.IsSuppressEvents Then Exit Sub
             IsDirty = True
-            RaiseEvent CellValueChanged(Me, e.ColumnName)
-            RaiseEvent GridChanged(Me, EventArgs.Empty)
+            Dim row = New GridRow(Me, e.RowIndex)
+            RaiseEvent CellValueChanged(Me, FindColumn(e.ColumnName), row)
+            RaiseEvent GridChanged(Me, row)
         End Sub
 
         Public Overrides Property ForeColor As Color

@@ -24,6 +24,90 @@ Namespace Controls.Grids
         Time
         Label
         ValueCell
+        ' Other names the screens use, each for the kind above it means.
+        Hidden = ValueCell
+        HiddenID = ValueCell
+        HiddenField = ValueCell
+        SystemColumn = ValueCell
+        HiddenColumn = ValueCell
+        HiddenText = ValueCell
+        HiddenInteger = ValueCell
+        RadGridViewTextBoxColumn = TextBox
+        TextBoxColumn = TextBox
+        TextBoxPro = TextBox
+        TextBoxField = TextBox
+        InbuiltText = Text
+        IsText = Text
+        Text_Plain = Text
+        NonEditableText = Text
+        NormalField = Text
+        Title = Text
+        DATABASE = Text
+        Autofit = Text
+        Standard = Text
+        DataBoundDataColumn = Text
+        UnboundText = Text
+        Auto = Text
+        Indicator = Text
+        AliasedColumn = Text
+        ReadOnlyTextColumn = Text
+        ContainerColumn = Text
+        Text_ColumnType = Text
+        GridDropDownButton = DropDownButton
+        DropDownButtonColumn = DropDownButton
+        DropDownButtonPro = DropDownButton
+        drggriddropdownbuttoncolumn = DropDownButton
+        Image = DropDownButton
+        InbuiltDate = [Date]
+        SeparatorCell = Separator
+        IsSeparator = Separator
+        SeparatorColumn = Separator
+        Separator_Vertical = Separator
+        SEPERATOR = Separator
+        UnboundSeperator = Separator
+        FieldSeparator = Separator
+        spacercolumn = Separator
+        HorizontalSeparator = Separator
+        DropdownList = ComboBox
+        Dropdown = ComboBox
+        ComboBoxList = ComboBox
+        RadDropDownList = ComboBox
+        ComboBox_ColumnType = ComboBox
+        IsNumeric = Numeric
+        NumberBox = Numeric
+        Numeric_ColumnType = Numeric
+        IsButton = Button
+        ButtonField = Button
+        DeleteColumn = Button
+        ButtonD = Button
+        DefaultButtonColumn = Button
+        SelectButton = Button
+        NavigationColumn = Button
+        ButtonColumn = Button
+        Button_ColumnType = Button
+        EditButton = Button
+        Delete = Button
+        DecimalColumn = [Decimal]
+        CheckBoxColumn = CheckBox
+        UnboundCheckbox = CheckBox
+        UIntendedCheckBox = CheckBox
+        Numeric_Int = [Integer]
+        LongInteger = [Integer]
+        Int = [Integer]
+        Int32 = [Integer]
+        ID = [Integer]
+        DatabaseAutoIncrementKey = [Integer]
+        DataBoundKeyColumn = [Integer]
+        UnboundInt = [Integer]
+        TextBoxAutoInc = [Integer]
+        NumericWhole = [Integer]
+        integercolumn = [Integer]
+        BigInteger = [Integer]
+        NumberMultiValue20ColSum_NumberInteger = [Integer]
+        Boolean_Value = [Boolean]
+        bit = [Boolean]
+        BooleanLabel_ColumnType = [Boolean]
+        Bool = [Boolean]
     End Enum
 
     Public Enum ColumnSummaryType
@@ -32,11 +116,26 @@ Namespace Controls.Grids
         Count
         CountExclNull
         Avg = 5
+        ' Other names the screens use.
+        [Nothing] = None
+        _Nothing = None
+        NoSummary = None
+        DataAggregation = Sum
+        Total = Sum
+        Average = Avg
     End Enum
 
     Public Enum DropDownButtonMenuItemType
         Standard
         Normal
+        ' Other names the screens use for a plain menu item.
+        ButtonOne = Standard
+        ConditionalVisible = Standard
+        Action = Standard
+        None = Standard
+        MenuItem = Standard
+        Link = Standard
+        Button = Standard
     End Enum
 
     ''' <summary>A permission holder for a grid column or a drop-down button menu item.</summary>
@@ -98,14 +197,15 @@ Namespace Controls.Grids
 
         Public Sub New(actionName As String, caption As String, Optional itemType As DropDownButtonMenuItemType = DropDownButtonMenuItemType.Standard,
                        Optional designPermissionType As PermissionType? = Nothing, Optional isDataAction As Boolean = False,
-                       Optional securityGroup As String = Nothing, Optional p7 As Object = Nothing, Optional p8 As Object = Nothing,
-                       Optional p9 As Object = Nothing, Optional p10 As Object = Nothing)
+                       Optional securityGroup As String = Nothing, Optional imageKey As Object = Nothing, Optional hideOnDisable As Object = Nothing,
+                       Optional controlPermissionsSecurityGroup As String = Nothing, Optional enableColumn As Object = Nothing)
             Me.ActionName = actionName
             Me.Caption = caption
             Me.ItemType = itemType
             Me.IsDataAction = isDataAction
             If designPermissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = designPermissionType.Value
             If Not String.IsNullOrEmpty(securityGroup) Then ControlPermissionHelper.SecurityGroup = securityGroup
+            If Not String.IsNullOrEmpty(controlPermissionsSecurityGroup) Then ControlPermissionHelper.SecurityGroup = controlPermissionsSecurityGroup
         End Sub
 
         Public ReadOnly Property ActionName As String
@@ -128,8 +228,10 @@ Namespace Controls.Grids
                        Optional summaryType As ColumnSummaryType = ColumnSummaryType.None, Optional summaryFormat As String = Nothing,
                        Optional isHiddenWhenEmpty As Boolean = False, Optional buttonName As String = Nothing,
                        Optional textAlignment As ContentAlignment = ContentAlignment.MiddleLeft,
-                       Optional p20 As Object = Nothing, Optional p21 As Object = Nothing, Optional p22 As Object = Nothing,
-                       Optional p23 As Object = Nothing, Optional p24 As Object = Nothing, Optional p25 As Object = Nothing)
+                       Optional minWidth As Object = Nothing, Optional isDataBound As Object = Nothing, Optional controlPermissionsSecurityGroup As String = Nothing,
+                       Optional permissionType As PermissionType? = Nothing, Optional summaryFormatString As String = Nothing, Optional defaultCellStyleFormat As String = Nothing,
+                       Optional alignment As ContentAlignment? = Nothing, Optional canChange As Object = Nothing, Optional exportFormatString As String = Nothing,
+                       Optional enableColumn As Object = Nothing)
             Me.ColumnName = columnName
             Me.ColumnType = columnType
             Me.Caption = caption
@@ -138,13 +240,18 @@ Namespace Controls.Grids
             Me.IsRequired = isRequired
             Me.IsDataAction = isDataAction
             Me.MaxLength = maxLength
-            Me.FormatString = formatString
+            ' Some screens give the same setting under another parameter name.
+            Me.FormatString = If(formatString, defaultCellStyleFormat)
             Me.RuleColumn = ruleColumn
             Me.SummaryType = summaryType
+            Me.SummaryFormat = If(summaryFormat, summaryFormatString)
             Me.ButtonName = buttonName
-            Me.TextAlignment = textAlignment
+            Me.TextAlignment = If(alignment, textAlignment)
+            If minWidth IsNot Nothing Then Me.MinWidth = CInt(minWidth)
             If designPermissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = designPermissionType.Value
+            If permissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = permissionType.Value
             If Not String.IsNullOrEmpty(securityGroup) Then ControlPermissionHelper.SecurityGroup = securityGroup
+            If Not String.IsNullOrEmpty(controlPermissionsSecurityGroup) Then ControlPermissionHelper.SecurityGroup = controlPermissionsSecurityGroup
         End Sub
 
         Public ReadOnly Property ColumnName As String
@@ -162,9 +269,16 @@ Namespace Controls.Grids
         Public Property FormatString As String
         Public Property RuleColumn As String
         Public Property SummaryType As ColumnSummaryType
+        Public Property SummaryFormat As String
+        Public Property MinWidth As Integer?
         Public Property ButtonName As String
         Public Property TextAlignment As ContentAlignment
         Public ReadOnly Property DropDownButtonMenuItems As New List(Of DropDownButtonMenuItem)
+
+        ''' <summary>The screens name a column by its GridColumn where a column name is asked (row values, combo data).</summary>
+        Public Shared Widening Operator CType(column As GridColumn) As String
+            Return column?.ColumnName
+        End Operator
     End Class
 
     ''' <summary>One row of a Grid: its values by column name.</summary>
@@ -184,13 +298,34 @@ Namespace Controls.Grids
             End Get
         End Property
 
-        ''' <summary>The value of a column; Nothing for DBNull or a column the data lacks.</summary>
-        Public Function Value(columnName As String) As Object
-            Dim row = DataRow
-            If row Is Nothing OrElse Not row.Table.Columns.Contains(columnName) Then Return Nothing
-            Dim v = row(columnName)
-            Return If(v Is DBNull.Value, Nothing, v)
-        End Function
+        ''' <summary>
+        ''' The value of a column; Nothing for DBNull or a column the data lacks. Setting a column the
+        ''' data lacks (the grid's own flag columns) adds it to the data first.
+        ''' </summary>
+        Public Property Value(columnName As String) As Object
+            Get
+                Dim row = DataRow
+                If row Is Nothing OrElse Not row.Table.Columns.Contains(columnName) Then Return Nothing
+                Dim v = row(columnName)
+                Return If(v Is DBNull.Value, Nothing, v)
+            End Get
+            Set(newValue As Object)
+                Dim row = DataRow
+                If row Is Nothing Then Exit Property
+                If Not row.Table.Columns.Contains(columnName) Then row.Table.Columns.Add(columnName, GetType(Object))
+                row(columnName) = If(newValue, DBNull.Value)
+            End Set
+        End Property
+
+        ''' <summary>row(column) reads or sets a value as Value does.</summary>
+        Default Public Property Item(columnName As String) As Object
+            Get
+                Return Value(columnName)
+            End Get
+            Set(newValue As Object)
+                Value(columnName) = newValue
+            End Set
+        End Property
 
         ''' <summary>The value the row had when loaded (before edits), for validation.</summary>
         Public Function ValidationValue(columnName As String) As Object

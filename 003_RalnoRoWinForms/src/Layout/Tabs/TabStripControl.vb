@@ -35,10 +35,11 @@ Namespace Layout.Tabs
             End Get
         End Property
 
-        Public ReadOnly Property SelectedTab As Tab
+        ''' <summary>The name of the tab shown; the screens compare it with their tab names.</summary>
+        Public ReadOnly Property SelectedTab As String
             Get
                 Dim window = TryCast(TabDock.ActiveWindow, TabWindow)
-                Return window?.Tab
+                Return window?.Tab?.Name
             End Get
         End Property
 

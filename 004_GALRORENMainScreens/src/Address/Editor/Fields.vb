@@ -19,45 +19,45 @@ Namespace Address.Editor
 
 #Region " Main Screen fields "
 
-        Public Property HeaderPanelTitleLabel As Label Implements IScreenFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IScreenFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IScreenFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
         ''' <summary>
         ''' This is a fixed identifier that the screen reports through IScreenFields. Leave it as it
         ''' is.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 4037 Implements IScreenFields.AppScreenID
+        Public Property AppScreenID As Integer? = 4037
 
 #End Region
 
         ' Main action buttons
-        Public Property MainSaveButton As Button Implements IScreenFields.MainSaveButton
-        Public Property MainCancelButton As Button Implements IScreenFields.MainCancelButton
-        Public Property MainDeleteButton As Button Implements IScreenFields.MainDeleteButton
-        Public Property Main_ExtPostcodeMapButton As Button Implements IScreenFields.Main_ExtPostcodeMapButton
+        Public Property MainSaveButton As Button
+        Public Property MainCancelButton As Button
+        Public Property MainDeleteButton As Button
+        Public Property Main_ExtPostcodeMapButton As Button
 
         ' Form specific fields or vars
-        Public Property AddressID As Integer? = Nothing Implements IFields.AddressID
-        Public Property PostcodeUrl As String = Nothing Implements IFields.PostcodeUrl
+        Public Property AddressID As Integer? = Nothing
+        Public Property PostcodeUrl As String = Nothing
 
         ' Main tab fields
-        Public Property Address1TextBox_Label As Label Implements IFields.Address1TextBox_Label
-        Public Property Address1TextBox As NonMaskedTextBox Implements IFields.Address1TextBox
+        Public Property Address1TextBox_Label As Label
+        Public Property Address1TextBox As NonMaskedTextBox
 
-        Public Property Address2TextBox_Label As Label Implements IFields.Address2TextBox_Label
-        Public Property Address2TextBox As NonMaskedTextBox Implements IFields.Address2TextBox
+        Public Property Address2TextBox_Label As Label
+        Public Property Address2TextBox As NonMaskedTextBox
 
-        Public Property Address3TextBox_Label As Label Implements IFields.Address3TextBox_Label
-        Public Property Address3TextBox As NonMaskedTextBox Implements IFields.Address3TextBox
+        Public Property Address3TextBox_Label As Label
+        Public Property Address3TextBox As NonMaskedTextBox
 
-        Public Property CountyTextBox_Label As Label Implements IFields.CountyTextBox_Label
-        Public Property CountyTextBox As NonMaskedTextBox Implements IFields.CountyTextBox
+        Public Property CountyTextBox_Label As Label
+        Public Property CountyTextBox As NonMaskedTextBox
 
-        Public Property PostCodeTextBox_Label As Label Implements IFields.PostCodeTextBox_Label
-        Public Property PostCodeTextBox As NonMaskedTextBox Implements IFields.PostCodeTextBox
+        Public Property PostCodeTextBox_Label As Label
+        Public Property PostCodeTextBox As NonMaskedTextBox
 
-        Public Property TownTextBox_Label As Label Implements IFields.TownTextBox_Label
-        Public Property TownTextBox As NonMaskedTextBox Implements IFields.TownTextBox
+        Public Property TownTextBox_Label As Label
+        Public Property TownTextBox As NonMaskedTextBox
 
 
         ''' <summary>

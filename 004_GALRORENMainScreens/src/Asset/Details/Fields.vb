@@ -24,13 +24,13 @@ Partial Public Class Fields
     ''' These four members implement IFields, so their names and types must stay in step with the
     ''' interface.
     ''' </summary>
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Label
+    Public Property HeaderPanelSubTitleLabel As Label
+    Public Property HeaderPanelUserInfoLabel As Label
     ''' <summary>
     ''' Nullable, so Nothing can stand for an unset screen ID without using a real value such as 0.
     ''' </summary>
-    Public Property AppScreenID As Integer? Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer?
 
 #End Region
 

@@ -26,32 +26,32 @@ Namespace Asset.List
 
 #Region "Header"
 
-        Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Labels.Label
+        Public Property HeaderPanelSubTitleLabel As Labels.Label
+        Public Property HeaderPanelUserInfoLabel As Labels.Label
 
 #End Region
 
 #Region "FilterPanel"
 
-        Public Property FilterPanelClearButton As Buttons.Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Buttons.Button Implements IFields.FilterPanelFilterButton
+        Public Property FilterPanelClearButton As Buttons.Button
+        Public Property FilterPanelFilterButton As Buttons.Button
 
-        Public Property FilterPanelExpandedFilterLabel As Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
+        Public Property FilterPanelExpandedFilterLabel As Labels.Label
+        Public Property FilterPanelCollapsedFilterLabel As Labels.Label
 
-        Public Property FilterPanelCollapseButton As Buttons.Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Buttons.Button Implements IFields.FilterPanelExpandButton
+        Public Property FilterPanelCollapseButton As Buttons.Button
+        Public Property FilterPanelExpandButton As Buttons.Button
 
-        Public Property Filter_ValidationLabel As Labels.Label Implements IFields.Filter_ValidationLabel
+        Public Property Filter_ValidationLabel As Labels.Label
 
 #End Region
 
 #Region "Screen"
 
-        Public Property AppScreenID As Nullable(Of Integer) = 4048 Implements IFields.AppScreenID
+        Public Property AppScreenID As Nullable(Of Integer) = 4048
 
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property Tabs As TabStrip
 
 #Region "GridTab"
 

@@ -17,32 +17,32 @@ Namespace Asset.Selector
 ''' </summary>
 Public Class Fields : Implements IFields
 
-     Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+     Public Property HeaderPanelTitleLabel As Label
 
-     Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+     Public Property HeaderPanelSubTitleLabel As Label
 
-     Public Property MainClearButton As Button Implements IFields.MainClearButton
+     Public Property MainClearButton As Button
 
-     Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+     Public Property MainCancelButton As Button
 
-     Public Property SearchTextBox_Label As Label Implements IFields.SearchTextBox_Label
-     Public Property SearchTextBox As NonMaskedTextBox Implements IFields.SearchTextBox
+     Public Property SearchTextBox_Label As Label
+     Public Property SearchTextBox As NonMaskedTextBox
 
-     Public Property AssetFullName As String = nothing Implements IFields.AssetFullName
+     Public Property AssetFullName As String = nothing
 
-     Public Property AssetID As Integer? = nothing Implements IFields.AssetID
+     Public Property AssetID As Integer? = nothing
 
      ''' <summary>
      ''' Starts as Nothing here, while SpawnParameters.IsInStock starts as False, so code copying
      ''' one into the other should not assume the same default.
      ''' </summary>
-     Public Property IsInStock As Boolean? = nothing Implements IFields.IsInStock
+     Public Property IsInStock As Boolean? = nothing
 
-     Public Property LocationID As Integer? = nothing Implements IFields.LocationID
+     Public Property LocationID As Integer? = nothing
 
-     Public Property Grid As Grid Implements IFields.Grid
+     Public Property Grid As Grid
 
-     Public Property Grid_Label As Labels.Label Implements IFields.Grid_Label
+     Public Property Grid_Label As Labels.Label
 
      Public Sub New(configuration As Configuration)
 

@@ -25,12 +25,12 @@ Public Class Fields
 
 #Region " Public Properties "
 
-  Public Property HeaderPanelTitleLabel() As Label Implements IFields.HeaderPanelTitleLabel
-  Public Property HeaderPanelSubTitleLabel() As Label Implements IFields.HeaderPanelSubTitleLabel
-  Public Property HeaderPanelUserInfoLabel() As Label Implements IFields.HeaderPanelUserInfoLabel
+  Public Property HeaderPanelTitleLabel() As Label
+  Public Property HeaderPanelSubTitleLabel() As Label
+  Public Property HeaderPanelUserInfoLabel() As Label
 
   Public Property AppScreenID As Integer? = 5486
-  Public Property MainCancelButton() As Button Implements IFields.MainCancelButton
+  Public Property MainCancelButton() As Button
 
 #End Region
 

@@ -24,22 +24,22 @@ Namespace AssetCheckIn.List
         ''' </summary>
         Private ReadOnly _cfg As Configuration
 
-        Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-        Public Property FilterPanelClearButton As Buttons.Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Buttons.Button Implements IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Buttons.Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Buttons.Button Implements IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As Labels.Label Implements IFields.Filter_ValidationLabel
+        Public Property HeaderPanelTitleLabel As Labels.Label
+        Public Property HeaderPanelSubTitleLabel As Labels.Label
+        Public Property HeaderPanelUserInfoLabel As Labels.Label
+        Public Property FilterPanelClearButton As Buttons.Button
+        Public Property FilterPanelFilterButton As Buttons.Button
+        Public Property FilterPanelExpandedFilterLabel As Labels.Label
+        Public Property FilterPanelCollapsedFilterLabel As Labels.Label
+        Public Property FilterPanelCollapseButton As Buttons.Button
+        Public Property FilterPanelExpandButton As Buttons.Button
+        Public Property Filter_ValidationLabel As Labels.Label
         ''' <summary>
         ''' This is set as a property initializer, so it is already in place when the constructor
         ''' body runs.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 5483 Implements IFields.AppScreenID
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property AppScreenID As Integer? = 5483
+        Public Property Tabs As TabStrip
         Public Property GridTab As Tab
         Public Property ExportReportButton As Buttons.Button
         Public Property DateFromFilterDatePicker As Controls.DateTimePickers.DatePicker
@@ -67,7 +67,7 @@ Namespace AssetCheckIn.List
         Public Property BadgeClientIDFilterComboBox_Label As Labels.Label
         Public Property LabelClientIDFilterComboBox As Controls.ComboBoxes.ComboBox
         Public Property LabelClientIDFilterComboBox_Label As Labels.Label
-        Public Property Grid As Controls.Grids.Grid Implements IFields.Grid
+        Public Property Grid As Controls.Grids.Grid
 
         ''' <summary>
         ''' These columns are Shared, so they are not held per instance. Each new Fields replaces

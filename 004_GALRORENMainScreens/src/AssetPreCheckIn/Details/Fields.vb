@@ -10,17 +10,17 @@ Public Class Fields
 
   Private ReadOnly _cfg As Configuration
 
-  Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-  Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-  Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-  Public Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelClearButton
-  Public Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelFilterButton
-  Public Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
-  Public Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
-  Public Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapseButton
-  Public Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandButton
-  Public Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Filter_ValidationLabel
-  Public Property AppScreenID As Integer? = 6010 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+  Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+  Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+  Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
+  Public Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button
+  Public Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button
+  Public Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+  Public Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+  Public Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button
+  Public Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button
+  Public Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label
+  Public Property AppScreenID As Integer? = 6010
 
   'Tab Strip'
   Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip

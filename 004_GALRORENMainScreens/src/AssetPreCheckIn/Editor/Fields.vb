@@ -95,22 +95,22 @@ Namespace AssetPreCheckIn.Editor
 
 #Region "Screen Header Controls"
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
         ''' <summary>
         ''' Not created in the constructor, so it stays Nothing until assigned.
         ''' </summary>
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelUserInfoLabel As Label
 
 #End Region  'Screen Header Controls
 
 #Region "Main Screen Button Controls"
 
-        Public Property AppScreenID As Integer? = 6011 Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 6011
 
-        Public Property MainSaveButton As Button Implements IFields.MainSaveButton
+        Public Property MainSaveButton As Button
 
-        Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+        Public Property MainCancelButton As Button
 
         ''' <summary>
         ''' Nothing means a new record. It is set from the save result, so later refreshes load the

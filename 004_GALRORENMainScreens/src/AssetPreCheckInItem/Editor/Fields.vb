@@ -7,21 +7,21 @@ Public Class Fields
 
     Private ReadOnly _cfg As Configuration
 
-    Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-    Public Property AppScreenID As Integer? = 6012 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
-    Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
-    Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
+    Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Property AppScreenID As Integer? = 6012
+    Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
+    Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
 
     ''' <summary>
     ''' The interface exposes these only by slot number, so each Implements clause decides which
     ''' launch value lands in which property. Swapping them silently swaps the IDs.
     ''' </summary>
-    Public Property AssetPreCheckInID As Integer? = Nothing Implements RalnoRo.WinForms.Interfaces.IFields.ScreenSpecificParameter01
-    Public Property AssetPreCheckInItemID As Integer? = Nothing Implements RalnoRo.WinForms.Interfaces.IFields.ScreenSpecificParameter02
-    Public Property ConsignmentClientID As Integer? = Nothing Implements RalnoRo.WinForms.Interfaces.IFields.ScreenSpecificParameter03
-    Public Property TrackingCode As String = Nothing Implements RalnoRo.WinForms.Interfaces.IFields.ScreenSpecificParameter04
+    Public Property AssetPreCheckInID As Integer? = Nothing
+    Public Property AssetPreCheckInItemID As Integer? = Nothing
+    Public Property ConsignmentClientID As Integer? = Nothing
+    Public Property TrackingCode As String = Nothing
 
     Public Property AssetSerialNoTextBox_Label As RalnoRo.WinForms.Controls.Labels.Label
     Public Property AssetSerialNoTextBox As RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox

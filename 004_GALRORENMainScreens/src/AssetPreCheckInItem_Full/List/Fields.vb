@@ -21,20 +21,20 @@ Public Class Fields
     ''' the end of New, which reads it.
     ''' </summary>
     Private ReadOnly _cfg As Configuration
-    Public Property HeaderPanelTitleLabel() As Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel() As Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel() As Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-    Public Property FilterPanelClearButton() As Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelClearButton
-    Public Property FilterPanelFilterButton() As Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelFilterButton
-    Public Property FilterPanelExpandedFilterLabel() As Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel() As Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
-    Public Property FilterPanelCollapseButton() As Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapseButton
-    Public Property FilterPanelExpandButton() As Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandButton
-    Public Property Filter_ValidationLabel() As Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Filter_ValidationLabel
-    Public Property AppScreenID As Integer? = 6124 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
-    Public Property Tabs() As Layout.Tabs.TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
-    Public Property GridTab() As Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.GridTab
-    Public Property ExportToExcelButton() As Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.ExportToExcelButton
+    Public Property HeaderPanelTitleLabel() As Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel() As Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel() As Controls.Labels.Label
+    Public Property FilterPanelClearButton() As Controls.Buttons.Button
+    Public Property FilterPanelFilterButton() As Controls.Buttons.Button
+    Public Property FilterPanelExpandedFilterLabel() As Controls.Labels.Label
+    Public Property FilterPanelCollapsedFilterLabel() As Controls.Labels.Label
+    Public Property FilterPanelCollapseButton() As Controls.Buttons.Button
+    Public Property FilterPanelExpandButton() As Controls.Buttons.Button
+    Public Property Filter_ValidationLabel() As Controls.Labels.Label
+    Public Property AppScreenID As Integer? = 6124
+    Public Property Tabs() As Layout.Tabs.TabStrip
+    Public Property GridTab() As Layout.Tabs.Tab
+    Public Property ExportToExcelButton() As Controls.Buttons.Button
 
     ''' <summary>
     ''' The filter controls and their labels are not part of IFields. Each control's Name is set to
@@ -66,7 +66,7 @@ Public Class Fields
     Public Property AssetTypeIDFilterComboBox_Label() As Controls.Labels.Label
     Public Property AssetModelIDFilterComboBox() As Controls.ComboBoxes.ComboBox
     Public Property AssetModelIDFilterComboBox_Label() As Controls.Labels.Label
-    Public Property Grid() As Controls.Grids.Grid Implements RalnoRo.WinForms.Interfaces.IFields.Grid
+    Public Property Grid() As Controls.Grids.Grid
 
     ''' <summary>
     ''' This second grid has the same visible data columns as Grid, but no AssetID,

@@ -10,25 +10,25 @@ Namespace AssetPreCheckInItem_Summary.List
 
     Private ReadOnly _cfg As Configuration
 
-    Public Overloads Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-    Public Overloads Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Overloads Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Overloads Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Overloads Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Overloads Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-    Public Overloads Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelClearButton
-    Public Overloads Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelFilterButton
-    Public Overloads Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
-    Public Overloads Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
-    Public Overloads Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapseButton
-    Public Overloads Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandButton
-    Public Overloads Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Filter_ValidationLabel
+    Public Overloads Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button
+    Public Overloads Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button
+    Public Overloads Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Overloads Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Overloads Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button
+    Public Overloads Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button
+    Public Overloads Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label
 
     ''' <summary>
     ''' The value is fixed per screen and exposed through IFields. It is nullable to fit the
     ''' interface.
     ''' </summary>
-    Public Overloads Property AppScreenID As Integer? = 6123 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+    Public Overloads Property AppScreenID As Integer? = 6123
 
-    Public Overloads Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
+    Public Overloads Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip
 
     Public Overloads Property GridTab As RalnoRo.WinForms.Layout.Tabs.Tab
     Public Overloads Property AddedFromDateFilterDatePicker As RalnoRo.WinForms.Controls.DateTimePickers.DatePicker

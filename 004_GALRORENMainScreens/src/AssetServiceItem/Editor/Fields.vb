@@ -243,19 +243,19 @@ Namespace AssetServiceItem.Editor
 			SoftwareCodeTextBox_Label.ControlPermissions.SecurityGroup = "Asset Processing"
 		End Sub
 
-		Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-		Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+		Public Property HeaderPanelTitleLabel As Label
+		Public Property HeaderPanelSubTitleLabel As Label
 		''' <summary>
 		''' Unlike the title and subtitle labels, nothing in the constructor creates this one, so it
 		''' stays Nothing until assigned.
 		''' </summary>
-		Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+		Public Property HeaderPanelUserInfoLabel As Label
 		''' <summary>
 		''' This is the only property given a default other than Nothing.
 		''' </summary>
-		Public Property AppScreenID As Integer? = 4790 Implements IFields.AppScreenID
-		Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-		Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+		Public Property AppScreenID As Integer? = 4790
+		Public Property MainSaveButton As Button
+		Public Property MainCancelButton As Button
 
 		Public Property Main_EditAssetServiceItem_PrevButton As Button
 		Public Property Main_EditAssetServiceItem_NextButton As Button

@@ -10,13 +10,13 @@ Namespace AssetServiceItem_Notes.Editor
 
 		Private ReadOnly _cfg As Configuration
 
-		Public Property HeaderPanelTitleLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelTitleLabel
+		Public Property HeaderPanelTitleLabel As WinForms.Controls.Labels.Label
 
-		Public Property HeaderPanelSubTitleLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+		Public Property HeaderPanelSubTitleLabel As WinForms.Controls.Labels.Label
 
-		Public Property HeaderPanelUserInfoLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+		Public Property HeaderPanelUserInfoLabel As WinForms.Controls.Labels.Label
 
-		Public Property AppScreenID As Integer? = 5378 Implements WinForms.Interfaces.IFields.AppScreenID 'AssetServiceItem_Notes.Editor
+		Public Property AppScreenID As Integer? = 5378 'AssetServiceItem_Notes.Editor
 
 		Public Property AssetServiceItemFullName As String = Nothing
 		Public Property AssetServiceItemID As Integer? = Nothing

@@ -336,27 +336,27 @@ Namespace AssetStatus_Current.List
             ' constructor.
             Tabs.UseCustomKeyHandlers(_cfg)
         End Sub
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-        Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
+        Public Property FilterPanelClearButton As Button
+        Public Property FilterPanelFilterButton As Button
+        Public Property FilterPanelExpandedFilterLabel As Label
+        Public Property FilterPanelCollapsedFilterLabel As Label
+        Public Property FilterPanelCollapseButton As Button
+        Public Property FilterPanelExpandButton As Button
+        Public Property Filter_ValidationLabel As Label
         ''' <summary>
         ''' Declared nullable by the interface, but this class always sets it in the constructor.
         ''' </summary>
-        Public Property AppScreenID As Integer? Implements IFields.AppScreenID
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property AppScreenID As Integer?
+        Public Property Tabs As TabStrip
         ''' <summary>
         ''' GridTab is not part of IFields. Code working through the interface reaches it only via
         ''' Tabs.
         ''' </summary>
         Public Property GridTab As Layout.Tabs.Tab
-        Public Property ExportReportButton As Button Implements IFields.ExportReportButton
+        Public Property ExportReportButton As Button
         ''' <summary>
         ''' None of the filter controls or their labels are on IFields. Only code holding the
         ''' concrete Fields type can see them.

@@ -92,18 +92,18 @@ Namespace AssetType.List
 
 #Region " Labels "
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
 
 #End Region
 
 #Region " Screen Info "
-        Public Property AppScreenID As Integer? = 4594 Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 4594
 #End Region
 
 #Region " Tabs "
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property Tabs As TabStrip
         Public Property GridTab As Tab
 #End Region
 

@@ -28,35 +28,35 @@ Public Class Fields
 
 #Region "Screen Setup"
 
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel As Label
 
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel As Label
 
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel As Label
 
 
 
-    Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
+    Public Property FilterPanelClearButton As Button
 
-    Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
+    Public Property FilterPanelFilterButton As Button
 
-    Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
+    Public Property FilterPanelExpandedFilterLabel As Label
 
-    Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
+    Public Property FilterPanelCollapsedFilterLabel As Label
 
-    Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
+    Public Property FilterPanelCollapseButton As Button
 
-    Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
+    Public Property FilterPanelExpandButton As Button
 
-    Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+    Public Property Filter_ValidationLabel As Label
 
     ''' <summary>
     ''' This value is the default exposed through IFields. It is a screen identifier, and nothing in
     ''' this class reads it.
     ''' </summary>
-    Public Property AppScreenID As Integer? = 4112 Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 4112
 
-    Public Property Tabs As TabStrip Implements IFields.Tabs
+    Public Property Tabs As TabStrip
 
     ''' <summary>
     ''' The configuration is stored first. The tab strip built at the end of this constructor needs
@@ -526,63 +526,63 @@ Public Class Fields
     ''' This implements the interface member ExportReportButton_BASE under a different name. Search
     ''' for the interface name when tracing callers.
     ''' </summary>
-    Property ExportReportButton As Button Implements IFields.ExportReportButton_BASE
+    Property ExportReportButton As Button
 
-    Property LastProcessedDateFromFilterDatePicker As DatePicker Implements IFields.LastProcessedDateFromFilterDatePicker
+    Property LastProcessedDateFromFilterDatePicker As DatePicker
 
-    Property LastProcessedDateFromFilterDatePicker_Label As Label Implements IFields.LastProcessedDateFromFilterDatePicker_Label
+    Property LastProcessedDateFromFilterDatePicker_Label As Label
 
-    Property LastProcessedDateToFilterDatePicker As DatePicker Implements IFields.LastProcessedDateToFilterDatePicker
+    Property LastProcessedDateToFilterDatePicker As DatePicker
 
-    Property LastProcessedDateToFilterDatePicker_Label As Label Implements IFields.LastProcessedDateToFilterDatePicker_Label
+    Property LastProcessedDateToFilterDatePicker_Label As Label
 
-    Property LastProcessedByUIDFilterComboBox As ComboBox Implements IFields.LastProcessedByUIDFilterComboBox
+    Property LastProcessedByUIDFilterComboBox As ComboBox
 
-    Property LastProcessedByUIDFilterComboBox_Label As Label Implements IFields.LastProcessedByUIDFilterComboBox_Label
+    Property LastProcessedByUIDFilterComboBox_Label As Label
 
-    Property LocationIDFilterComboBox As ComboBox Implements IFields.LocationIDFilterComboBox
+    Property LocationIDFilterComboBox As ComboBox
 
-    Property LocationIDFilterComboBox_Label As Label Implements IFields.LocationIDFilterComboBox_Label
+    Property LocationIDFilterComboBox_Label As Label
 
-    Property AssetTypeIDFilterComboBox As ComboBox Implements IFields.AssetTypeIDFilterComboBox
+    Property AssetTypeIDFilterComboBox As ComboBox
 
-    Property AssetTypeIDFilterComboBox_Label As Label Implements IFields.AssetTypeIDFilterComboBox_Label
+    Property AssetTypeIDFilterComboBox_Label As Label
 
-    Property AssetModelIDFilterComboBox As ComboBox Implements IFields.AssetModelIDFilterComboBox
+    Property AssetModelIDFilterComboBox As ComboBox
 
-    Property AssetModelIDFilterComboBox_Label As Label Implements IFields.AssetModelIDFilterComboBox_Label
+    Property AssetModelIDFilterComboBox_Label As Label
 
-    Property ConsignmentClientIDFilterComboBox As ComboBox Implements IFields.ConsignmentClientIDFilterComboBox
+    Property ConsignmentClientIDFilterComboBox As ComboBox
 
-    Property ConsignmentClientIDFilterComboBox_Label As Label Implements IFields.ConsignmentClientIDFilterComboBox_Label
+    Property ConsignmentClientIDFilterComboBox_Label As Label
 
-    Property OwnerClientIDFilterComboBox As ComboBox Implements IFields.OwnerClientIDFilterComboBox
+    Property OwnerClientIDFilterComboBox As ComboBox
 
-    Property OwnerClientIDFilterComboBox_Label As Label Implements IFields.OwnerClientIDFilterComboBox_Label
+    Property OwnerClientIDFilterComboBox_Label As Label
 
-    Property ServiceContractIDFilterComboBox As ComboBox Implements IFields.ServiceContractIDFilterComboBox
+    Property ServiceContractIDFilterComboBox As ComboBox
 
-    Property ServiceContractIDFilterComboBox_Label As Label Implements IFields.ServiceContractIDFilterComboBox_Label
+    Property ServiceContractIDFilterComboBox_Label As Label
 
-    Property WorkflowTypeIDFilterComboBox As ComboBox Implements IFields.WorkflowTypeIDFilterComboBox
+    Property WorkflowTypeIDFilterComboBox As ComboBox
 
-    Property WorkflowTypeIDFilterComboBox_Label As Label Implements IFields.WorkflowTypeIDFilterComboBox_Label
+    Property WorkflowTypeIDFilterComboBox_Label As Label
 
-    Property ModelGroupIDFilterComboBox As ComboBox Implements IFields.ModelGroupIDFilterComboBox
+    Property ModelGroupIDFilterComboBox As ComboBox
 
-    Property ModelGroupIDFilterComboBox_Label As Label Implements IFields.ModelGroupIDFilterComboBox_Label
+    Property ModelGroupIDFilterComboBox_Label As Label
 
-    Property FilterAssetStatusIDFilterComboBox As ComboBox Implements IFields.FilterAssetStatusIDFilterComboBox
+    Property FilterAssetStatusIDFilterComboBox As ComboBox
 
-    Property FilterAssetStatusIDFilterComboBox_Label As Label Implements IFields.FilterAssetStatusIDFilterComboBox_Label
+    Property FilterAssetStatusIDFilterComboBox_Label As Label
 
-    Property ReturnReasonIDFilterComboBox As ComboBox Implements IFields.ReturnReasonIDFilterComboBox
+    Property ReturnReasonIDFilterComboBox As ComboBox
 
-    Property ReturnReasonIDFilterComboBox_Label As Label Implements IFields.ReturnReasonIDFilterComboBox_Label
+    Property ReturnReasonIDFilterComboBox_Label As Label
 
-    Property AssetSerialNoFilterTextBox As NonMaskedTextBox Implements IFields.AssetSerialNoFilterTextBox
+    Property AssetSerialNoFilterTextBox As NonMaskedTextBox
 
-    Property AssetSerialNoFilterTextBox_Label As Label Implements IFields.AssetSerialNoFilterTextBox_Label
+    Property AssetSerialNoFilterTextBox_Label As Label
 
 
 #End Region
@@ -690,7 +690,7 @@ Public Class Fields
 
     End Structure
 
-    Public Property Grid As Grid Implements IFields.Grid
+    Public Property Grid As Grid
 
 #End Region
 

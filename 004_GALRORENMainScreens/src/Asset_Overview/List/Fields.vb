@@ -144,47 +144,47 @@ Public Class Fields
     End Sub
 
 #Region "Header Panel"
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Label
+    Public Property HeaderPanelSubTitleLabel As Label
+    Public Property HeaderPanelUserInfoLabel As Label
 
 #End Region
 
 #Region "Filter Panel"
-    Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-    Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-    Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-    Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-    Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
-    Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
-    Public Property AppScreenID As Integer? = 5012 Implements IFields.AppScreenID
+    Public Property FilterPanelClearButton As Button
+    Public Property FilterPanelFilterButton As Button
+    Public Property FilterPanelExpandedFilterLabel As Label
+    Public Property FilterPanelCollapsedFilterLabel As Label
+    Public Property FilterPanelCollapseButton As Button
+    Public Property FilterPanelExpandButton As Button
+    Public Property Filter_ValidationLabel As Label
+    Public Property AppScreenID As Integer? = 5012
 
 #End Region
 
 #Region " Main Screen "
 
-    Public Property Tabs As TabStrip Implements IFields.Tabs
-    Public Property GridTab As Tab Implements IFields.GridTab
+    Public Property Tabs As TabStrip
+    Public Property GridTab As Tab
 
-    Public Property EditStockLocation_CompleteButton As Button Implements IFields.EditStockLocation_CompleteButton
-    Public Property AssetStorage_AddButton As Button Implements IFields.AssetStorage_AddButton
-    Public Property AssetStorage_EndButton As Button Implements IFields.AssetStorage_EndButton
+    Public Property EditStockLocation_CompleteButton As Button
+    Public Property AssetStorage_AddButton As Button
+    Public Property AssetStorage_EndButton As Button
 
 #End Region
 
-    Public Property LocationIDFilterComboBox As ComboBox Implements IFields.LocationIDFilterComboBox
-    Public Property LocationIDFilterComboBox_Label As Label Implements IFields.LocationIDFilterComboBox_Label
-    Public Property InStockStockCageStockLocationNameFilterTextBox As NonMaskedTextBox Implements IFields.InStockStockCageStockLocationNameFilterTextBox
-    Public Property InStockStockCageStockLocationNameFilterTextBox_Label As Label Implements IFields.InStockStockCageStockLocationNameFilterTextBox_Label
-    Public Property InStockStockLayerStockLocationNameFilterTextBox As NonMaskedTextBox Implements IFields.InStockStockLayerStockLocationNameFilterTextBox
-    Public Property InStockStockLayerStockLocationNameFilterTextBox_Label As Label Implements IFields.InStockStockLayerStockLocationNameFilterTextBox_Label
-    Public Property ManufactureYearFilterComboBox As ComboBox Implements IFields.ManufactureYearFilterComboBox
-    Public Property ManufactureYearFilterComboBox_Label As Label Implements IFields.ManufactureYearFilterComboBox_Label
+    Public Property LocationIDFilterComboBox As ComboBox
+    Public Property LocationIDFilterComboBox_Label As Label
+    Public Property InStockStockCageStockLocationNameFilterTextBox As NonMaskedTextBox
+    Public Property InStockStockCageStockLocationNameFilterTextBox_Label As Label
+    Public Property InStockStockLayerStockLocationNameFilterTextBox As NonMaskedTextBox
+    Public Property InStockStockLayerStockLocationNameFilterTextBox_Label As Label
+    Public Property ManufactureYearFilterComboBox As ComboBox
+    Public Property ManufactureYearFilterComboBox_Label As Label
 
 #Region "Grid"
 
-    Public Property Grid As Grid Implements IFields.Grid
+    Public Property Grid As Grid
 
     ''' <summary>
     ''' These properties are Shared, so they belong to the type and not to a Fields instance. Each

@@ -255,21 +255,21 @@ Namespace Asset_Query.Editor
         ''' <summary>
         ''' These members satisfy IFields. Renaming or retyping one breaks its Implements clause.
         ''' </summary>
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
         ''' <summary>
         ''' The constructor never creates this label, so it is still Nothing after New unless
         ''' something assigns it.
         ''' </summary>
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
         ''' <summary>
         ''' Property initializers run before the rest of the constructor body, so AppScreenID
         ''' already holds 4672 when New starts.
         ''' </summary>
-        Public Property AppScreenID As Int32? = 4672 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
-        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
-        Public Property Main_EditSalesOrderLine_StockLayerStockLocationIDButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.Main_EditSalesOrderLine_StockLayerStockLocationIDButton
+        Public Property AppScreenID As Int32? = 4672
+        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property Main_EditSalesOrderLine_StockLayerStockLocationIDButton As RalnoRo.WinForms.Controls.Buttons.Button
 
 #End Region
 

@@ -3,23 +3,23 @@ Namespace Asset_StocktakeSimple.Selector
         Implements RalnoRo.WinForms.Interfaces.IFields
 
 #Region "HEADER PANEL FIELDS"
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label _
-            Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label _
-            Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+
 #End Region
 
 #Region "MAIN STANDARD FOOTER BUTTON FIELDS"
-        Public Property MainClearButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainClearButton
-        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
+        Public Property MainClearButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
 
 #End Region
 
 #Region "SEARCH FIELDS"
         'Label for Search TextBox
-        Public Property SearchTextBox_Label As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.SearchTextBox_Label
+        Public Property SearchTextBox_Label As RalnoRo.WinForms.Controls.Labels.Label
         'Search TextBox Trigger
-        Public Property SearchTextBox As RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox Implements RalnoRo.WinForms.Interfaces.IFields.SearchTextBox
+        Public Property SearchTextBox As RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox
 #End Region
 
 #Region "SPAWN PARAMS"
@@ -118,8 +118,8 @@ Namespace Asset_StocktakeSimple.Selector
 
 
 #Region "GRID"
-        Public Property Grid As RalnoRo.WinForms.Controls.Grids.Grid Implements RalnoRo.WinForms.Interfaces.IFields.Grid
-        Public Property Grid_Label As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Grid_Label
+        Public Property Grid As RalnoRo.WinForms.Controls.Grids.Grid
+        Public Property Grid_Label As RalnoRo.WinForms.Controls.Labels.Label
 
         ''' <summary>
         ''' The columns are Shared. Each new Fields instance reassigns the same column objects, and

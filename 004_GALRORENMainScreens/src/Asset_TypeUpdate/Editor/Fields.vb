@@ -20,12 +20,12 @@ Namespace Asset_TypeUpdate.Editor
 	Public Class Fields
 		Implements IFields
 		Private ReadOnly _cfg As Configuration
-		Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-		Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-		Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-		Public Property AppScreenID As Integer? = 5827 Implements IFields.AppScreenID
-		Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-		Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+		Public Property HeaderPanelTitleLabel As Label
+		Public Property HeaderPanelSubTitleLabel As Label
+		Public Property HeaderPanelUserInfoLabel As Label
+		Public Property AppScreenID As Integer? = 5827
+		Public Property MainSaveButton As Button
+		Public Property MainCancelButton As Button
 
 #Region "Fields"
 		''' <summary>

@@ -17,34 +17,34 @@ Namespace Client.Details
         ''' property can be renamed here without losing the binding, but the member named after
         ''' Implements must keep matching IFields.
         ''' </summary>
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
         ''' <summary>
         ''' Nothing means no screen ID has been set. Read it with HasValue or GetValueOrDefault,
         ''' because .Value throws InvalidOperationException when it is empty.
         ''' </summary>
-        Public Property AppScreenID As Integer? Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+        Public Property AppScreenID As Integer?
         ''' <summary>
         ''' These properties have public setters, so any holder of an IFields can replace a control
         ''' reference. Each one is Nothing until it is set.
         ''' </summary>
-        Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
-        Public Property MainTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.MainTab
-        Public Property ContactTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.ContactTab
-        Public Property InvoiceSettingsTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.InvoiceSettingsTab
-        Public Property ClientInvoiceLineTypeTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.ClientInvoiceLineTypeTab
-        Public Property ClientInvoiceGroupTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.ClientInvoiceGroupTab
-        Public Property ClientAssetModelTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.ClientAssetModelTab
-        Public Property ClientBadgeLabelTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.ClientBadgeLabelTab
-        Public Property ClientAssetTypeTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.ClientAssetTypeTab
-        Public Property ModelGroup_ForeignAssetTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.ModelGroup_ForeignAssetTab
-        Public Property ModelGroupItem_ForeignAssetTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.ModelGroupItem_ForeignAssetTab
-        Public Property ModelGroup_RepatAssetTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.ModelGroup_RepatAssetTab
-        Public Property ModelGroupItem_RepatAssetTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.ModelGroupItem_RepatAssetTab
-        Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
-        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
-        Public Property ContactSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.ContactSaveButton
-        Public Property ContactCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.ContactCancelButton
+        Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip
+        Public Property MainTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property ContactTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property InvoiceSettingsTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property ClientInvoiceLineTypeTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property ClientInvoiceGroupTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property ClientAssetModelTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property ClientBadgeLabelTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property ClientAssetTypeTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property ModelGroup_ForeignAssetTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property ModelGroupItem_ForeignAssetTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property ModelGroup_RepatAssetTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property ModelGroupItem_RepatAssetTab As RalnoRo.WinForms.Layout.Tabs.Tab
+        Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property ContactSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property ContactCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
     End Class
 End Namespace

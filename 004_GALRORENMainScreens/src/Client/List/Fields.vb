@@ -157,22 +157,22 @@ Public Class Fields
 #End Region
 
 #Region " Properties "
-    Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelUserInfoLabel
-    Public Property FilterPanelClearButton As Controls.Buttons.Button Implements Interfaces.IFields.FilterPanelClearButton
-    Public Property FilterPanelFilterButton As Controls.Buttons.Button Implements Interfaces.IFields.FilterPanelFilterButton
-    Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label Implements Interfaces.IFields.FilterPanelExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label Implements Interfaces.IFields.FilterPanelCollapsedFilterLabel
-    Public Property FilterPanelCollapseButton As Controls.Buttons.Button Implements Interfaces.IFields.FilterPanelCollapseButton
-    Public Property FilterPanelExpandButton As Controls.Buttons.Button Implements Interfaces.IFields.FilterPanelExpandButton
-    Public Property Filter_ValidationLabel As Controls.Labels.Label Implements Interfaces.IFields.Filter_ValidationLabel
+    Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
+    Public Property FilterPanelClearButton As Controls.Buttons.Button
+    Public Property FilterPanelFilterButton As Controls.Buttons.Button
+    Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label
+    Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label
+    Public Property FilterPanelCollapseButton As Controls.Buttons.Button
+    Public Property FilterPanelExpandButton As Controls.Buttons.Button
+    Public Property Filter_ValidationLabel As Controls.Labels.Label
 
     ''' <summary>
     ''' Fixed screen identifier. It has a default value here and is not set in the constructor.
     ''' </summary>
-    Public Property AppScreenID As Integer? = 4035 Implements Interfaces.IFields.AppScreenID
-    Public Property Tabs As Layout.Tabs.TabStrip Implements Interfaces.IFields.Tabs
+    Public Property AppScreenID As Integer? = 4035
+    Public Property Tabs As Layout.Tabs.TabStrip
 
     ''' <summary>
     ''' From here down, the members are specific to this screen and are not part of IFields.

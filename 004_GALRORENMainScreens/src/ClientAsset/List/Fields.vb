@@ -109,36 +109,36 @@ Namespace ClientAsset.List
 
         End Sub
 
-        Public Property HeaderPanelTitleLabel As Label _
-            Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label _
-            Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label _
-            Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
 
-        Public Property FilterPanelClearButton As Button _
-            Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Button _
-            Implements IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As Label _
-            Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Label _
-            Implements IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Button _
-            Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Button _
-            Implements IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As Label _
-            Implements IFields.Filter_ValidationLabel
+        Public Property HeaderPanelSubTitleLabel As Label
+
+        Public Property HeaderPanelUserInfoLabel As Label
+
+
+        Public Property FilterPanelClearButton As Button
+
+        Public Property FilterPanelFilterButton As Button
+
+        Public Property FilterPanelExpandedFilterLabel As Label
+
+        Public Property FilterPanelCollapsedFilterLabel As Label
+
+        Public Property FilterPanelCollapseButton As Button
+
+        Public Property FilterPanelExpandButton As Button
+
+        Public Property Filter_ValidationLabel As Label
+
 
         ''' <summary>
         ''' This is nullable by the interface, but the constructor always sets it, so it is never
         ''' Nothing after construction.
         ''' </summary>
-        Public Property AppScreenID As Integer? _
-            Implements IFields.AppScreenID
-        Public Property Tabs As TabStrip _
-            Implements IFields.Tabs
+        Public Property AppScreenID As Integer?
+
+        Public Property Tabs As TabStrip
+
         ''' <summary>
         ''' GridTab and the filter and grid properties below are not part of IFields. Code must
         ''' reach them through this class.

@@ -272,19 +272,19 @@ Namespace ClientAsset_Summary.List
 			Public Shared Property PreSeparator124890 As GridColumn
 			Public Shared Property ClientAssetCount As GridColumn
 		End Structure
-		Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-		Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-		Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-		Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-		Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-		Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-		Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-		Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-		Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
+		Public Property HeaderPanelTitleLabel As Label
+		Public Property HeaderPanelSubTitleLabel As Label
+		Public Property HeaderPanelUserInfoLabel As Label
+		Public Property FilterPanelClearButton As Button
+		Public Property FilterPanelFilterButton As Button
+		Public Property FilterPanelExpandedFilterLabel As Label
+		Public Property FilterPanelCollapsedFilterLabel As Label
+		Public Property FilterPanelCollapseButton As Button
+		Public Property FilterPanelExpandButton As Button
 		Public Property Filter_ValidationLabel As Label
 		Public Property AppScreenID As Integer? = 5586
-		Public Property Tabs As TabStrip Implements IFields.Tabs
-		Public Property GridTab As Tab Implements IFields.GridTab
+		Public Property Tabs As TabStrip
+		Public Property GridTab As Tab
 		Public Property EditExcelImport_ClientAssetImport_TorviNoButton As Button
 		Public Property EditClientAssetImport_TorviNoButton As Button
 		Public Property ClientIDFilterComboBox As ComboBox
@@ -303,7 +303,7 @@ Namespace ClientAsset_Summary.List
 		Public Property HasClientAssetImport_TorviNo As Boolean? = Nothing
 		Public Property HasNoClientAssetImport_TorviNo As Boolean? = Nothing
 		Public Property IsTorviNo As Boolean? = Nothing
-		Public Property Grid As Grid Implements IFields.Grid
+		Public Property Grid As Grid
 	End Class
 
 

@@ -50,7 +50,7 @@ Namespace ClientInvoice.Details
         ''' assigning a control does not dispose, detach or re-parent the one it replaces, so the
         ''' caller must handle the old control. Until a property is set, its getter returns Nothing.
         ''' </summary>
-        Public Property StatementApprovedContactNameTextBox As NonMaskedTextBox Implements IFields.StatementApprovedContactNameTextBox
+        Public Property StatementApprovedContactNameTextBox As NonMaskedTextBox
             Get
                 Return _StatementApprovedContactNameTextBox
             End Get
@@ -63,7 +63,7 @@ Namespace ClientInvoice.Details
         ''' Setting a label does not change the text box it is named after, and the reverse is also
         ''' true. Each control of a pair has to be set separately.
         ''' </summary>
-        Public Property StatementApprovedTextTextBox_Label As Label Implements IFields.StatementApprovedTextTextBox_Label
+        Public Property StatementApprovedTextTextBox_Label As Label
             Get
                 Return _StatementApprovedTextTextBox_Label
             End Get
@@ -72,7 +72,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property StatementApprovedTextTextBox As NonMaskedTextBox Implements IFields.StatementApprovedTextTextBox
+        Public Property StatementApprovedTextTextBox As NonMaskedTextBox
             Get
                 Return _StatementApprovedTextTextBox
             End Get
@@ -81,7 +81,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property StatementCancelledTextTextBox_Label As Label Implements IFields.StatementCancelledTextTextBox_Label
+        Public Property StatementCancelledTextTextBox_Label As Label
             Get
                 Return _StatementCancelledTextTextBox_Label
             End Get
@@ -90,7 +90,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property StatementCancelledTextTextBox As NonMaskedTextBox Implements IFields.StatementCancelledTextTextBox
+        Public Property StatementCancelledTextTextBox As NonMaskedTextBox
             Get
                 Return _StatementCancelledTextTextBox
             End Get
@@ -99,7 +99,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property StatementConfirmedTextTextBox_Label As Label Implements IFields.StatementConfirmedTextTextBox_Label
+        Public Property StatementConfirmedTextTextBox_Label As Label
             Get
                 Return _StatementConfirmedTextTextBox_Label
             End Get
@@ -108,7 +108,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property StatementConfirmedTextTextBox As NonMaskedTextBox Implements IFields.StatementConfirmedTextTextBox
+        Public Property StatementConfirmedTextTextBox As NonMaskedTextBox
             Get
                 Return _StatementConfirmedTextTextBox
             End Get
@@ -121,7 +121,7 @@ Namespace ClientInvoice.Details
         ''' The grid fields are private, so other code reaches them only through these properties.
         ''' Replacing a grid here changes what every later caller of IFields gets.
         ''' </summary>
-        Public Property ClientInvoiceSummaryLineGrid As Grid Implements IFields.ClientInvoiceSummaryLineGrid
+        Public Property ClientInvoiceSummaryLineGrid As Grid
             Get
                 Return _ClientInvoiceSummaryLineGrid
             End Get
@@ -130,7 +130,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property ClientInvoiceQueryGrid As Grid Implements IFields.ClientInvoiceQueryGrid
+        Public Property ClientInvoiceQueryGrid As Grid
             Get
                 Return _ClientInvoiceQueryGrid
             End Get
@@ -139,7 +139,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property ClientInvoiceDebitLineGrid As Grid Implements IFields.ClientInvoiceDebitLineGrid
+        Public Property ClientInvoiceDebitLineGrid As Grid
             Get
                 Return _ClientInvoiceDebitLineGrid
             End Get
@@ -148,7 +148,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property ClientInvoiceCreditLineGrid As Grid Implements IFields.ClientInvoiceCreditLineGrid
+        Public Property ClientInvoiceCreditLineGrid As Grid
             Get
                 Return _ClientInvoiceCreditLineGrid
             End Get
@@ -157,7 +157,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property ClientInvoiceFileGrid As Grid Implements IFields.ClientInvoiceFileGrid
+        Public Property ClientInvoiceFileGrid As Grid
             Get
                 Return _ClientInvoiceFileGrid
             End Get
@@ -166,7 +166,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property ClientInvoiceEmailGrid As Grid Implements IFields.ClientInvoiceEmailGrid
+        Public Property ClientInvoiceEmailGrid As Grid
             Get
                 Return _ClientInvoiceEmailGrid
             End Get
@@ -175,7 +175,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property ClientInvoiceNominalBreakdownGrid As Grid Implements IFields.ClientInvoiceNominalBreakdownGrid
+        Public Property ClientInvoiceNominalBreakdownGrid As Grid
             Get
                 Return _ClientInvoiceNominalBreakdownGrid
             End Get
@@ -184,7 +184,7 @@ Namespace ClientInvoice.Details
             End Set
         End Property
 
-        Public Property ClientInvoiceJournalGrid As Grid Implements IFields.ClientInvoiceJournalGrid
+        Public Property ClientInvoiceJournalGrid As Grid
             Get
                 Return _ClientInvoiceJournalGrid
             End Get

@@ -38,54 +38,54 @@ Namespace ClientInvoice.Details
         ''' <summary>
         ''' Nullable, so Nothing means no screen ID is set. Check HasValue before reading Value.
         ''' </summary>
-        Public Property AppScreenID As Integer? Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer?
 
         ''' <summary>
         ''' Each control property here is an auto-property that is Nothing until assigned.
         ''' </summary>
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property Tabs As TabStrip
 
-        Public Property MainTab As Tab Implements IFields.MainTab
+        Public Property MainTab As Tab
 
-        Public Property ClientInvoiceSummaryLineTab As Tab Implements IFields.ClientInvoiceSummaryLineTab
+        Public Property ClientInvoiceSummaryLineTab As Tab
 
-        Public Property ClientInvoiceQueryTab As Tab Implements IFields.ClientInvoiceQueryTab
+        Public Property ClientInvoiceQueryTab As Tab
 
-        Public Property ClientInvoiceDebitLineTab As Tab Implements IFields.ClientInvoiceDebitLineTab
+        Public Property ClientInvoiceDebitLineTab As Tab
 
-        Public Property ClientInvoiceCreditLineTab As Tab Implements IFields.ClientInvoiceCreditLineTab
+        Public Property ClientInvoiceCreditLineTab As Tab
 
-        Public Property ClientInvoiceFileTab As Tab Implements IFields.ClientInvoiceFileTab
+        Public Property ClientInvoiceFileTab As Tab
 
-        Public Property ClientInvoiceEmailTab As Tab Implements IFields.ClientInvoiceEmailTab
+        Public Property ClientInvoiceEmailTab As Tab
 
-        Public Property ClientInvoiceNominalBreakdownTab As Tab Implements IFields.ClientInvoiceNominalBreakdownTab
+        Public Property ClientInvoiceNominalBreakdownTab As Tab
 
-        Public Property ClientInvoiceJournalTab As Tab Implements IFields.ClientInvoiceJournalTab
+        Public Property ClientInvoiceJournalTab As Tab
 
-        Public Property AuditTrailTab As Tab Implements IFields.AuditTrailTab
+        Public Property AuditTrailTab As Tab
 
-        Public Property MainSaveButton As Buttons.Button Implements IFields.MainSaveButton
+        Public Property MainSaveButton As Buttons.Button
 
-        Public Property MainCancelButton As Buttons.Button Implements IFields.MainCancelButton
+        Public Property MainCancelButton As Buttons.Button
 
-        Public Property ClientInvoiceQuerySaveButton As Buttons.Button Implements IFields.ClientInvoiceQuerySaveButton
+        Public Property ClientInvoiceQuerySaveButton As Buttons.Button
 
-        Public Property ClientInvoiceQueryCancelButton As Buttons.Button Implements IFields.ClientInvoiceQueryCancelButton
+        Public Property ClientInvoiceQueryCancelButton As Buttons.Button
 
-        Public Property ClientInvoiceDebitLineSaveButton As Buttons.Button Implements IFields.ClientInvoiceDebitLineSaveButton
+        Public Property ClientInvoiceDebitLineSaveButton As Buttons.Button
 
-        Public Property ClientInvoiceDebitLineCancelButton As Buttons.Button Implements IFields.ClientInvoiceDebitLineCancelButton
+        Public Property ClientInvoiceDebitLineCancelButton As Buttons.Button
 
-        Public Property ClientInvoiceCreditLineSaveButton As Buttons.Button Implements IFields.ClientInvoiceCreditLineSaveButton
+        Public Property ClientInvoiceCreditLineSaveButton As Buttons.Button
 
-        Public Property ClientInvoiceCreditLineCancelButton As Buttons.Button Implements IFields.ClientInvoiceCreditLineCancelButton
+        Public Property ClientInvoiceCreditLineCancelButton As Buttons.Button
 
-        Public Property ClientInvoiceFileSaveButton As Buttons.Button Implements IFields.ClientInvoiceFileSaveButton
+        Public Property ClientInvoiceFileSaveButton As Buttons.Button
 
-        Public Property ClientInvoiceFileCancelButton As Buttons.Button Implements IFields.ClientInvoiceFileCancelButton
+        Public Property ClientInvoiceFileCancelButton As Buttons.Button
 
-        Public Property RefreshClientInvoiceLineButton As Buttons.Button Implements IFields.RefreshClientInvoiceLineButton
+        Public Property RefreshClientInvoiceLineButton As Buttons.Button
 
 #End Region
 

@@ -6,15 +6,15 @@ Namespace ClientInvoice.Selector
 Public Class Fields
 	Implements RalnoRo.WinForms.Interfaces.IFields
 
-  Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-  Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+  Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+  Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-  Public Property MainClearButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainClearButton
-  Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
+  Public Property MainClearButton As RalnoRo.WinForms.Controls.Buttons.Button
+  Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-  Public Property HasFiltersChanged As Boolean Implements RalnoRo.WinForms.Interfaces.IFields.HasFiltersChanged
-  Public Property SearchTextBox_Label As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.SearchTextBox_Label
-  Public Property SearchTextBox As RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox Implements RalnoRo.WinForms.Interfaces.IFields.SearchTextBox
+  Public Property HasFiltersChanged As Boolean
+  Public Property SearchTextBox_Label As RalnoRo.WinForms.Controls.Labels.Label
+  Public Property SearchTextBox As RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox
 
 	''' <summary>
 	''' These three start as Nothing. The constructor never assigns them.
@@ -77,8 +77,8 @@ Public Class Fields
 	''' <summary>
 	''' Grid_Label is not set in the constructor, so it stays Nothing unless assigned elsewhere.
 	''' </summary>
-	Public Property Grid As RalnoRo.WinForms.Controls.Grids.Grid Implements RalnoRo.WinForms.Interfaces.IFields.Grid
-	Public Property Grid_Label As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Grid_Label
+	Public Property Grid As RalnoRo.WinForms.Controls.Grids.Grid
+	Public Property Grid_Label As RalnoRo.WinForms.Controls.Labels.Label
 
 	''' <summary>
 	''' Every property here is Shared. Each new Fields instance overwrites the same columns, and the

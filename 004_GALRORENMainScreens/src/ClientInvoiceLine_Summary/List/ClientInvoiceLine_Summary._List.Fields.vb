@@ -33,22 +33,22 @@ Public Class Fields
     Private ReadOnly _cfg As Configuration
 
 #Region "Header"
-    Public Property HeaderPanelTitleLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As WinForms.Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As WinForms.Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As WinForms.Controls.Labels.Label
 #End Region
 
 #Region "Filter"
-    Public Property FilterPanelClearButton As WinForms.Controls.Buttons.Button Implements WinForms.Interfaces.IFields.FilterPanelClearButton
-    Public Property FilterPanelFilterButton As WinForms.Controls.Buttons.Button Implements WinForms.Interfaces.IFields.FilterPanelFilterButton
-    Public Property FilterPanelExpandedFilterLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
-    Public Property FilterPanelCollapseButton As WinForms.Controls.Buttons.Button Implements WinForms.Interfaces.IFields.FilterPanelCollapseButton
-    Public Property FilterPanelExpandButton As WinForms.Controls.Buttons.Button Implements WinForms.Interfaces.IFields.FilterPanelExpandButton
-    Public Property Filter_ValidationLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.Filter_ValidationLabel
+    Public Property FilterPanelClearButton As WinForms.Controls.Buttons.Button
+    Public Property FilterPanelFilterButton As WinForms.Controls.Buttons.Button
+    Public Property FilterPanelExpandedFilterLabel As WinForms.Controls.Labels.Label
+    Public Property FilterPanelCollapsedFilterLabel As WinForms.Controls.Labels.Label
+    Public Property FilterPanelCollapseButton As WinForms.Controls.Buttons.Button
+    Public Property FilterPanelExpandButton As WinForms.Controls.Buttons.Button
+    Public Property Filter_ValidationLabel As WinForms.Controls.Labels.Label
 #End Region
 
-    Public Property AppScreenID As Integer? = 5870 Implements WinForms.Interfaces.IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 5870
 
 #Region "Layout"
     Public Property Tabs As WinForms.Layout.Tabs.TabStrip

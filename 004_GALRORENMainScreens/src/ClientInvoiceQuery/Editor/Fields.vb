@@ -78,16 +78,16 @@ Public Class Fields
         QueryNotesTextBox_Label.ControlPermissions.SecurityGroup = "Client Invoices"
     End Sub
 
-    Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-    Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
     ''' <summary>
     ''' This label is not created in the constructor, so it stays Nothing until assigned.
     ''' </summary>
-    Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-    Public Property AppScreenID As Integer? = 6056 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 6056
     Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
 
     Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button

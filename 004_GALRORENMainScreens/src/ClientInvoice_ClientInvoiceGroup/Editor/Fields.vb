@@ -20,15 +20,15 @@ Namespace ClientInvoice_ClientInvoiceGroup.Editor
 
         Private ReadOnly _cfg As Configuration
 
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property AppScreenID As Integer? = 5981 Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 5981
 
 
-        Public Property MainSaveButton As CSWF.Buttons.Button Implements IFields.MainSaveButton
-        Public Property MainCancelButton As CSWF.Buttons.Button Implements IFields.MainCancelButton
+        Public Property MainSaveButton As CSWF.Buttons.Button
+        Public Property MainCancelButton As CSWF.Buttons.Button
 
 
         Public Property ClientIDComboBox_Label As CSWF.Labels.Label

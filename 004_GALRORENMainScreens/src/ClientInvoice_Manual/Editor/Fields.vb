@@ -17,12 +17,12 @@ Namespace ClientInvoice_Manual.Editor
         Private ReadOnly _cfg As Configuration
 
 #Region " Top Controls "
-        Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Labels.Label
+        Public Property HeaderPanelSubTitleLabel As Labels.Label
+        Public Property HeaderPanelUserInfoLabel As Labels.Label
         Public Property AppScreenID As Integer? = 6066
-        Public Property MainSaveButton As Buttons.Button Implements IFields.MainSaveButton
-        Public Property MainCancelButton As Buttons.Button Implements IFields.MainCancelButton
+        Public Property MainSaveButton As Buttons.Button
+        Public Property MainCancelButton As Buttons.Button
 #End Region
 
 #Region " Scalar Fields "

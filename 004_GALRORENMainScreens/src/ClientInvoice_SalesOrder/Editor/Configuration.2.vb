@@ -48,13 +48,13 @@ Namespace ClientInvoice_SalesOrder.Editor
 
 
         'this is used to set the security.
-        Public Property HeaderPanelTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-        Public Property AppScreenID As Integer? = 5978 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
+        Public Property AppScreenID As Integer? = 5978
 
-        Public Property MainSaveButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
-        Public Property MainCancelButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
+        Public Property MainSaveButton As Button
+        Public Property MainCancelButton As Button
 
         Public Property ConsignmentClientIDComboBox_Label As Label
         Public Property ConsignmentClientIDComboBox As ComboBox

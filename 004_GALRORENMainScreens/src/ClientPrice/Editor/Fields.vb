@@ -21,21 +21,21 @@ Public Class Fields : Implements IFields
 	' ----------------------------------------
 	' TAB Layout/Font Configuration
 	' ----------------------------------------
-	Public Property HeaderPanelTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-	Public Property HeaderPanelSubTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-	Public Property HeaderPanelUserInfoLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-	Public Property AppScreenID() As Integer? = 5863 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+	Public Property HeaderPanelTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label
+	Public Property HeaderPanelSubTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label
+	Public Property HeaderPanelUserInfoLabel() As RalnoRo.WinForms.Controls.Labels.Label
+	Public Property AppScreenID() As Integer? = 5863
 	''' <summary>
 	''' Fixed values with no setter, so this screen always lays out its grid horizontally and its
 	''' edit panel vertically.
 	''' </summary>
-	Public ReadOnly Property GridOrientation() As System.Windows.Forms.Orientation Implements RalnoRo.WinForms.Interfaces.IFields.GridOrientation
+	Public ReadOnly Property GridOrientation() As System.Windows.Forms.Orientation
 		Get
 			Return System.Windows.Forms.Orientation.Horizontal
 		End Get
 	End Property
 
-	Public ReadOnly Property EditPanelOrientation() As System.Windows.Forms.Orientation Implements RalnoRo.WinForms.Interfaces.IFields.EditPanelOrientation
+	Public ReadOnly Property EditPanelOrientation() As System.Windows.Forms.Orientation
 		Get
 			Return System.Windows.Forms.Orientation.Vertical
 		End Get
@@ -47,12 +47,12 @@ Public Class Fields : Implements IFields
 	' ----------------------------------------
 
 	' MAIN: Common Pane Save Buttons  
-	Public Property MainSaveButton() As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
-	Public Property MainCancelButton() As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
-	Public Property MainDeleteButton() As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainDeleteButton
+	Public Property MainSaveButton() As RalnoRo.WinForms.Controls.Buttons.Button
+	Public Property MainCancelButton() As RalnoRo.WinForms.Controls.Buttons.Button
+	Public Property MainDeleteButton() As RalnoRo.WinForms.Controls.Buttons.Button
 
 	' Main Screen (Grid) Parent ID
-	Public Property ClientPriceID() As Integer? = Nothing Implements RalnoRo.WinForms.Interfaces.IFields.MainScreenRecordIDValue
+	Public Property ClientPriceID() As Integer? = Nothing
 
 	' ----------------------------------------
 	' Parameter/Dependent Fields

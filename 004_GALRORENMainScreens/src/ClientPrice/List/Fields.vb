@@ -29,9 +29,9 @@ Public Class Fields
     Public Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button
     Public Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-    Public Property AppScreenID As Integer? Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+    Public Property AppScreenID As Integer?
 
-    Public Property Tabs As TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
+    Public Property Tabs As TabStrip
 
     Public Property GridTab As Tab
 

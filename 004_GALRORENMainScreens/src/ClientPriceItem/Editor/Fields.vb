@@ -23,14 +23,14 @@ Public Class Fields
 
 #Region "Form-level Controls - header panel, buttons"
 
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Label
+    Public Property HeaderPanelSubTitleLabel As Label
+    Public Property HeaderPanelUserInfoLabel As Label
 
     Public Property AppScreenID As Integer? = 5875 ' Set the screen's AppScreenID here to define default Page/Tab sort order
 
-    Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-    Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+    Public Property MainSaveButton As Button
+    Public Property MainCancelButton As Button
 
 #End Region
 

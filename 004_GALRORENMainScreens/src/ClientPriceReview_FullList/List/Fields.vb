@@ -191,83 +191,83 @@ Implements Interfaces.IFields
 	
 #Region " Screen Controls "
 	
-	Public Property HeaderPanelTitleLabel As Controls.Labels.Label _
-		Implements Interfaces.IFields.HeaderPanelTitleLabel
+	Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+
 	
-	Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label _
-		Implements Interfaces.IFields.HeaderPanelSubTitleLabel
+	Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+
 	
-	Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label _
-		Implements Interfaces.IFields.HeaderPanelUserInfoLabel
+	Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
+
 	
-	Public Property FilterPanelClearButton As Controls.Buttons.Button _
-		Implements Interfaces.IFields.FilterPanelClearButton
+	Public Property FilterPanelClearButton As Controls.Buttons.Button
+
 	
-	Public Property FilterPanelFilterButton As Controls.Buttons.Button _
-		Implements Interfaces.IFields.FilterPanelFilterButton
+	Public Property FilterPanelFilterButton As Controls.Buttons.Button
+
 	
-	Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label _
-		Implements Interfaces.IFields.FilterPanelExpandedFilterLabel
+	Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label
+
 	
-	Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label _
-		Implements Interfaces.IFields.FilterPanelCollapsedFilterLabel
+	Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label
+
 	
-	Public Property FilterPanelCollapseButton As Controls.Buttons.Button _
-		Implements Interfaces.IFields.FilterPanelCollapseButton
+	Public Property FilterPanelCollapseButton As Controls.Buttons.Button
+
 	
-	Public Property FilterPanelExpandButton As Controls.Buttons.Button _
-		Implements Interfaces.IFields.FilterPanelExpandButton
+	Public Property FilterPanelExpandButton As Controls.Buttons.Button
+
 	
-	Public Property Filter_ValidationLabel As Controls.Labels.Label _
-		Implements Interfaces.IFields.Filter_ValidationLabel
+	Public Property Filter_ValidationLabel As Controls.Labels.Label
+
 	
-	Public Property AppScreenID As Integer? _
-		Implements Interfaces.IFields.AppScreenID
+	Public Property AppScreenID As Integer?
+
 	
-	Public Property Tabs As Layout.Tabs.TabStrip _
-		Implements Interfaces.IFields.Tabs
+	Public Property Tabs As Layout.Tabs.TabStrip
+
 	
-	Public Property GridTab As Layout.Tabs.Tab _
-		Implements Interfaces.IFields.GridTab
+	Public Property GridTab As Layout.Tabs.Tab
+
 	
-	Public Property ClientIDFilterComboBox As Controls.ComboBoxes.ComboBox _
-		Implements Interfaces.IFields.ClientIDFilterComboBox
+	Public Property ClientIDFilterComboBox As Controls.ComboBoxes.ComboBox
+
 	
-	Public Property ClientIDFilterComboBox_Label As Controls.Labels.Label _
-		Implements Interfaces.IFields.ClientIDFilterComboBox_Label
+	Public Property ClientIDFilterComboBox_Label As Controls.Labels.Label
+
 	
-	Public Property FilterClientPriceReviewStatusIDFilterComboBox As Controls.ComboBoxes.ComboBox _
-		Implements Interfaces.IFields.FilterClientPriceReviewStatusIDFilterComboBox
+	Public Property FilterClientPriceReviewStatusIDFilterComboBox As Controls.ComboBoxes.ComboBox
+
 	
-	Public Property FilterClientPriceReviewStatusIDFilterComboBox_Label As Controls.Labels.Label _
-		Implements Interfaces.IFields.FilterClientPriceReviewStatusIDFilterComboBox_Label
+	Public Property FilterClientPriceReviewStatusIDFilterComboBox_Label As Controls.Labels.Label
+
 	
-	Public Property LastPriceReviewFromDateFilterDatePicker As Controls.DateTimePickers.DatePicker _
-		Implements Interfaces.IFields.LastPriceReviewFromDateFilterDatePicker
+	Public Property LastPriceReviewFromDateFilterDatePicker As Controls.DateTimePickers.DatePicker
+
 	
-	Public Property LastPriceReviewFromDateFilterDatePicker_Label As Controls.Labels.Label _
-		Implements Interfaces.IFields.LastPriceReviewFromDateFilterDatePicker_Label
+	Public Property LastPriceReviewFromDateFilterDatePicker_Label As Controls.Labels.Label
+
 	
-	Public Property LastPriceReviewToDateFilterDatePicker As Controls.DateTimePickers.DatePicker _
-		Implements Interfaces.IFields.LastPriceReviewToDateFilterDatePicker
+	Public Property LastPriceReviewToDateFilterDatePicker As Controls.DateTimePickers.DatePicker
+
 	
-	Public Property LastPriceReviewToDateFilterDatePicker_Label As Controls.Labels.Label _
-		Implements Interfaces.IFields.LastPriceReviewToDateFilterDatePicker_Label
+	Public Property LastPriceReviewToDateFilterDatePicker_Label As Controls.Labels.Label
+
 	
-	Public Property NextPriceReviewDueFromDateFilterDatePicker As Controls.DateTimePickers.DatePicker _
-		Implements Interfaces.IFields.NextPriceReviewDueFromDateFilterDatePicker
+	Public Property NextPriceReviewDueFromDateFilterDatePicker As Controls.DateTimePickers.DatePicker
+
 	
-	Public Property NextPriceReviewDueFromDateFilterDatePicker_Label As Controls.Labels.Label _
-		Implements Interfaces.IFields.NextPriceReviewDueFromDateFilterDatePicker_Label
+	Public Property NextPriceReviewDueFromDateFilterDatePicker_Label As Controls.Labels.Label
+
 	
-	Public Property NextPriceReviewDueToDateFilterDatePicker As Controls.DateTimePickers.DatePicker _
-		Implements Interfaces.IFields.NextPriceReviewDueToDateFilterDatePicker
+	Public Property NextPriceReviewDueToDateFilterDatePicker As Controls.DateTimePickers.DatePicker
+
 	
-	Public Property NextPriceReviewDueToDateFilterDatePicker_Label As Controls.Labels.Label _
-		Implements Interfaces.IFields.NextPriceReviewDueToDateFilterDatePicker_Label
+	Public Property NextPriceReviewDueToDateFilterDatePicker_Label As Controls.Labels.Label
+
 	
-	Public Property Grid As Controls.Grids.Grid _
-		Implements Interfaces.IFields.Grid
+	Public Property Grid As Controls.Grids.Grid
+
 	
 #End Region
 

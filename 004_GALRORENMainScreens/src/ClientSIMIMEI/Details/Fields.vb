@@ -101,9 +101,9 @@ Namespace ClientSIMIMEI.Details
 
 
         Private ReadOnly _cfg As RalnoRo.WinForms.Base.Configuration
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
         Public Property AppScreenID As Integer? = 5872
         Public Property Tabs As TabStrip
         Public Property ClientSIMIMEI_ValidImportTab As Tab

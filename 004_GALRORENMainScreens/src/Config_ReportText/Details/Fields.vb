@@ -23,16 +23,16 @@ Namespace Config_ReportText.Details
         ''' These three labels, AppScreenID and Tabs are the members exposed through IFields. The
         ''' individual tabs, buttons and input boxes are reached only through this class.
         ''' </summary>
-        Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
 #End Region
 
 #Region " SCREEN SETTINGS "
         ''' <summary>
         ''' Nullable to match IFields, and preset to 4109 when the object is created.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 4109 Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 4109
         ''' <summary>
         ''' ReadOnly, so it can only be set in the constructor. It is kept for the tab strip's key
         ''' handlers.
@@ -47,7 +47,7 @@ Namespace Config_ReportText.Details
 		''' Tabs is the only tab member exposed through IFields. The single tabs below are set up in
 		''' the constructor and handed to it.
 		''' </summary>
-		Public Property Tabs As Layout.Tabs.TabStrip Implements IFields.Tabs
+		Public Property Tabs As Layout.Tabs.TabStrip
 		Public Property MainTab As Layout.Tabs.Tab
 		Public Property DisposalTab As Layout.Tabs.Tab
 		Public Property TriageTab As Layout.Tabs.Tab

@@ -19,9 +19,9 @@ Namespace Contact.Editor
 
 #Region "Header"
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
 
 #End Region
 
@@ -163,7 +163,7 @@ Namespace Contact.Editor
 
 #Region "Main"
 
-        Public Property AppScreenID As System.Int32? = 4038 Implements IFields.AppScreenID
+        Public Property AppScreenID As System.Int32? = 4038
         Public Property AddressID As System.Int32? = Nothing
         Public Property ClientID As System.Int32? = Nothing
         Public Property ContactID As System.Int32? = Nothing
@@ -193,9 +193,9 @@ Namespace Contact.Editor
 #End Region
 
 #Region "Controls"
-        Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements IFields.MainSaveButton
-        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements IFields.MainCancelButton
-        Public Property MainDeleteButton As RalnoRo.WinForms.Controls.Buttons.Button Implements IFields.MainDeleteButton
+        Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property MainDeleteButton As RalnoRo.WinForms.Controls.Buttons.Button
         Public Property Main_EditAddressButton As RalnoRo.WinForms.Controls.Buttons.Button
 
         Public Property DepartmentTextBox As NonMaskedTextBox

@@ -31,9 +31,9 @@ Namespace ConveyorAsset.Editor
     ''' </summary>
     Private ReadOnly _cfg As Configuration
 
-  Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-  Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-  Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+  Public Property HeaderPanelTitleLabel As Label
+  Public Property HeaderPanelSubTitleLabel As Label
+  Public Property HeaderPanelUserInfoLabel As Label
   Public Property AppScreenID As Int32? = 6007
   Public Property MainCancelButton As Button
   Public Property ConveyorAssetID As Int32? = Nothing

@@ -24,39 +24,39 @@ Public Class Fields : Implements IFields
     Private ReadOnly _cfg As Configuration
 
     ' Header Panel
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Label
+    Public Property HeaderPanelSubTitleLabel As Label
+    Public Property HeaderPanelUserInfoLabel As Label
 
-    Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-    Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
+    Public Property FilterPanelClearButton As Button
+    Public Property FilterPanelFilterButton As Button
 
-    Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-    Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-    Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
-    Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+    Public Property FilterPanelExpandedFilterLabel As Label
+    Public Property FilterPanelCollapsedFilterLabel As Label
+    Public Property FilterPanelCollapseButton As Button
+    Public Property FilterPanelExpandButton As Button
+    Public Property Filter_ValidationLabel As Label
 
     ''' <summary>
     ''' This is not part of IFields, unlike the other properties, and it is set by its initializer
     ''' rather than in the constructor.
     ''' </summary>
     Public Property AppScreenID As Integer? = 6006
-    Public Property Tabs As TabStrip Implements IFields.Tabs
+    Public Property Tabs As TabStrip
 
-    Public Property GridTab As Tab Implements IFields.GridTab
+    Public Property GridTab As Tab
 
 
-    Public Property ExportReportButton As Button Implements IFields.ExportReportButton
+    Public Property ExportReportButton As Button
 
-    Public Property DateFromFilterDatePicker As DatePicker Implements IFields.DateFromFilterDatePicker
-    Public Property DateFromFilterDatePicker_Label As Label Implements IFields.DateFromFilterDatePicker_Label
-    Public Property DateToFilterDatePicker As DatePicker Implements IFields.DateToFilterDatePicker
-    Public Property DateToFilterDatePicker_Label As Label Implements IFields.DateToFilterDatePicker_Label
-    Public Property FilterConveyorStatusIDFilterComboBox As ComboBox Implements IFields.FilterConveyorStatusIDFilterComboBox
-    Public Property FilterConveyorStatusIDFilterComboBox_Label As Label Implements IFields.FilterConveyorStatusIDFilterComboBox_Label
-    Public Property DBSearchTextFilterTextBox As NonMaskedTextBox Implements IFields.DBSearchTextFilterTextBox
-    Public Property DBSearchTextFilterTextBox_Label As Label Implements IFields.DBSearchTextFilterTextBox_Label
+    Public Property DateFromFilterDatePicker As DatePicker
+    Public Property DateFromFilterDatePicker_Label As Label
+    Public Property DateToFilterDatePicker As DatePicker
+    Public Property DateToFilterDatePicker_Label As Label
+    Public Property FilterConveyorStatusIDFilterComboBox As ComboBox
+    Public Property FilterConveyorStatusIDFilterComboBox_Label As Label
+    Public Property DBSearchTextFilterTextBox As NonMaskedTextBox
+    Public Property DBSearchTextFilterTextBox_Label As Label
 
     ''' <summary>
     ''' These columns are Shared, so there is one set per process. Each new Fields overwrites them,
@@ -88,7 +88,7 @@ Public Class Fields : Implements IFields
 
         Public Shared Property EditConveyorAssetButton As GridColumn
     End Structure
-    Public Property Grid As Grid Implements IFields.Grid
+    Public Property Grid As Grid
 
     ''' <summary>
     ''' Order matters here. _cfg is set first, the columns come before the grid, and GridTab comes

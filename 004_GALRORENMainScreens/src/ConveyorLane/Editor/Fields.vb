@@ -112,15 +112,15 @@ Public Class Fields
 		
 	End Sub
 	
-	Public Property AppScreenID As Integer? = 6008 Implements IFields.AppScreenID
+	Public Property AppScreenID As Integer? = 6008
 	Public Property ConveyorLaneID As Integer? = Nothing
-	Public Property HeaderPanelSubTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-	Public Property HeaderPanelTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
+	Public Property HeaderPanelSubTitleLabel As Label
+	Public Property HeaderPanelTitleLabel As Label
 	''' <summary>
 	''' Unlike the other two header labels, this one is not created by the constructor and stays
 	''' Nothing until assigned.
 	''' </summary>
-	Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+	Public Property HeaderPanelUserInfoLabel As Label
 	Public Property IsDisposalCheckBox As CheckBoxes.CheckBox
 	Public Property IsDisposalCheckBox_Label As Label
 	Public Property IsErrorCheckBox As CheckBoxes.CheckBox
@@ -142,7 +142,7 @@ Public Class Fields
 	Public Property IsWorkReqAtCheckInCheckBox_Label As Label
 	Public Property LaneNoTextBox As TextBoxes.MaskedNumericTextBox(Of Integer)
 	Public Property LaneNoTextBox_Label As Label
-	Public Property MainCancelButton As Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
-	Public Property MainSaveButton As Buttons.Button Implements IFields.MainSaveButton
+	Public Property MainCancelButton As Buttons.Button
+	Public Property MainSaveButton As Buttons.Button
 End Class
 End Namespace

@@ -104,17 +104,17 @@ Public Class Fields
 
 #Region "#HeaderPanel- Title and Subtitle Fields"
 
-  Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-  Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-  Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+  Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+  Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+  Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
 #End Region
 
 #Region "#MainSave- MainDelete- and MainCancel Fields"
 
-  Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
-  Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
-  Public Property MainDeleteButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainDeleteButton
+  Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
+  Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
+  Public Property MainDeleteButton As RalnoRo.WinForms.Controls.Buttons.Button
 
 #End Region
 

@@ -152,19 +152,19 @@ Namespace DBUserRole.List
 
         End Sub
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-        Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
+        Public Property FilterPanelClearButton As Button
+        Public Property FilterPanelFilterButton As Button
 
-        Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
+        Public Property FilterPanelExpandedFilterLabel As Label
 
-        Public Property FilterPanelCollapsedFilterLabel As Label _
-            Implements IFields.FilterPanelCollapsedFilterLabel
+        Public Property FilterPanelCollapsedFilterLabel As Label
 
-        Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
+
+        Public Property FilterPanelCollapseButton As Button
+        Public Property FilterPanelExpandButton As Button
 
         ''' <summary>
         ''' Unlike the other filter controls, this label is not part of IFields.
@@ -175,7 +175,7 @@ Namespace DBUserRole.List
         ''' <summary>
         ''' The type is nullable to match IFields, but the constructor always sets 4030.
         ''' </summary>
-        Public Property AppScreenID As Integer? Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer?
         Public Property Tabs As TabStrip
         Public Property GridTab As Tab
         Public Property GridSaveButton As Button

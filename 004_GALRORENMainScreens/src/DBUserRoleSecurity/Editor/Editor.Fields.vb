@@ -18,20 +18,20 @@ Namespace DBUserRoleSecurity.Editor
 
         Private ReadOnly _cfg As Configuration
 
-        Public Property HeaderPanelTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
         ''' <summary>
         ''' Default screen ID; the setter is public, so callers may replace it.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 4564 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
-        Public Property MainSaveButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
-        Public Property MainCancelButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
+        Public Property AppScreenID As Integer? = 4564
+        Public Property MainSaveButton As Button
+        Public Property MainCancelButton As Button
 
         ''' <summary>
         ''' Nothing until a record key is supplied; it is exposed to the framework as the key field.
         ''' </summary>
-        Public Property UserRoleSecurityID As Integer? = Nothing Implements RalnoRo.WinForms.Interfaces.IFields.KeyField
+        Public Property UserRoleSecurityID As Integer? = Nothing
 
         Public Property PermissionTypeIDComboBox_Label As Label
         Public Property PermissionTypeIDComboBox As ComboBox

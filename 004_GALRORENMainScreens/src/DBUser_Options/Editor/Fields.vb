@@ -18,14 +18,14 @@ Namespace DBUser_Options.Editor
 
 #Region "Fixed   - CreateFields() Class Properties"
 
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property AppScreenID As Integer? = 4142 Implements IFields.AppScreenID 'APPSCREEN.Fields.APPSCREENID
+        Public Property AppScreenID As Integer? = 4142 'APPSCREEN.Fields.APPSCREENID
 
-        Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements IFields.MainSaveButton
-        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements IFields.MainCancelButton
+        Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
 
         ''' <summary>
         ''' Nothing means no saved row yet. It is set from the spawn parameters on first load and

@@ -29,25 +29,25 @@ Namespace DebitCreditInvoiceLineType.List
         ''' constructor.
         ''' </summary>
         Private ReadOnly _cfg As Configuration
-        Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-        Public Property FilterPanelClearButton As Buttons.Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Buttons.Button Implements IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Buttons.Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Buttons.Button Implements IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As Labels.Label Implements IFields.Filter_ValidationLabel
+        Public Property HeaderPanelTitleLabel As Labels.Label
+        Public Property HeaderPanelSubTitleLabel As Labels.Label
+        Public Property HeaderPanelUserInfoLabel As Labels.Label
+        Public Property FilterPanelClearButton As Buttons.Button
+        Public Property FilterPanelFilterButton As Buttons.Button
+        Public Property FilterPanelExpandedFilterLabel As Labels.Label
+        Public Property FilterPanelCollapsedFilterLabel As Labels.Label
+        Public Property FilterPanelCollapseButton As Buttons.Button
+        Public Property FilterPanelExpandButton As Buttons.Button
+        Public Property Filter_ValidationLabel As Labels.Label
         ''' <summary>
         ''' A property initializer runs before the constructor body, so this value is already set
         ''' before any control below is created.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 6053 Implements IFields.AppScreenID
-        Public Property Tabs As TabStrip Implements IFields.Tabs
-        Public Property GridTab As Tab Implements IFields.GridTab
-        Public Property GridSaveButton As Buttons.Button Implements IFields.GridSaveButton
-        Public Property GridCancelButton As Buttons.Button Implements IFields.GridCancelButton
+        Public Property AppScreenID As Integer? = 6053
+        Public Property Tabs As TabStrip
+        Public Property GridTab As Tab
+        Public Property GridSaveButton As Buttons.Button
+        Public Property GridCancelButton As Buttons.Button
         ''' <summary>
         ''' Not part of IFields, so code that sees only the interface cannot reach this button. The
         ''' same holds for Grid.
@@ -57,10 +57,10 @@ Namespace DebitCreditInvoiceLineType.List
         ''' Code that goes through IFields reaches this combo box as DropDownList1ComboBox, not by
         ''' this property's name. Renaming either side breaks the mapping.
         ''' </summary>
-        Public Property InvoiceTypeIDFilterComboBox As ComboBoxes.ComboBox _
-            Implements IFields.DropDownList1ComboBox
-        Public Property InvoiceTypeIDFilterComboBox_Label As Labels.Label _
-            Implements IFields.DropDownList1ComboBox_Label
+        Public Property InvoiceTypeIDFilterComboBox As ComboBoxes.ComboBox
+
+        Public Property InvoiceTypeIDFilterComboBox_Label As Labels.Label
+
         Public Property Grid As Grids.Grid
         ''' <summary>
         ''' These are Shared properties, so there is one set for the type, not one per Fields

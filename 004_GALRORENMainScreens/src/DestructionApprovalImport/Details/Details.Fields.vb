@@ -204,11 +204,11 @@ Public Class Fields
   Private ReadOnly _cfg As Configuration
 
 
-  Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelTitleLabel
-  Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelSubTitleLabel
-  Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelUserInfoLabel
+  Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+  Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+  Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
 
-  Public Property AppScreenID As Integer? = 6137 Implements Interfaces.IFields.AppScreenID
+  Public Property AppScreenID As Integer? = 6137
 
 
   Public Property Tabs As TabStrip

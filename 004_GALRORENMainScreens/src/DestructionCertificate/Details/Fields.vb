@@ -118,15 +118,15 @@ Public Class Fields : Implements RalnoRo.WinForms.Interfaces.IFields
 
 	End Sub
 
-	Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelTitleLabel
-	Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelSubTitleLabel
-	Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelUserInfoLabel
+	Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+	Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+	Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
 	''' <summary>
 	''' This initializer runs before the constructor body, so the screen identifier is set as soon
 	''' as the object exists.
 	''' </summary>
-	Public Property AppScreenID As Int32? = 5039 Implements Interfaces.IFields.AppScreenID
-	Public Property Tabs As Layout.Tabs.TabStrip Implements Interfaces.IFields.Tabs
+	Public Property AppScreenID As Int32? = 5039
+	Public Property Tabs As Layout.Tabs.TabStrip
 	Public Property MainTab As Layout.Tabs.Tab
 	Public Property MainSaveButton As Controls.Buttons.Button
 	Public Property MainCancelButton As Controls.Buttons.Button

@@ -15,19 +15,19 @@ Public Class Fields
     Private ReadOnly _cfg As Configuration
 
 
-    Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
 
 
     Public Property AppScreenID As Integer? = 5426
 
 
-    Public Property Tabs As Layout.Tabs.TabStrip Implements IFields.Tabs
-    Public Property GridTab As Layout.Tabs.Tab Implements IFields.GridTab
+    Public Property Tabs As Layout.Tabs.TabStrip
+    Public Property GridTab As Layout.Tabs.Tab
 
 
-    Public Property Grid As Controls.Grids.Grid Implements IFields.Grid
+    Public Property Grid As Controls.Grids.Grid
     ''' <summary>
     ''' Column definitions are Shared, so constructing another Fields replaces the columns for every
     ''' instance.

@@ -22,7 +22,7 @@ Namespace DispatchLoad.Details
         ''' Only the three header labels and AppScreenID implement IFields. Code that sees this
         ''' object through IFields cannot reach the tabs, buttons or grids.
         ''' </summary>
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
             Get
                 Return _HeaderPanelTitleLabel
             End Get
@@ -32,7 +32,7 @@ Namespace DispatchLoad.Details
         End Property
         Private _HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
             Get
                 Return _HeaderPanelSubTitleLabel
             End Get
@@ -42,7 +42,7 @@ Namespace DispatchLoad.Details
         End Property
         Private _HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
             Get
                 Return _HeaderPanelUserInfoLabel
             End Get
@@ -52,7 +52,7 @@ Namespace DispatchLoad.Details
         End Property
         Private _HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property AppScreenID As Integer? Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+        Public Property AppScreenID As Integer?
             Get
                 Return _AppScreenID
             End Get

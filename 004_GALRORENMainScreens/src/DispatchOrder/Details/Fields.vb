@@ -42,40 +42,40 @@ Namespace DispatchOrder.Details
         ''' property's own name. A property can be renamed freely, but the clause must keep naming
         ''' an existing IFields member or the class stops compiling.
         ''' </summary>
-        Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Property HeaderPanelTitleLabel As Label
+        Property HeaderPanelSubTitleLabel As Label
+        Property HeaderPanelUserInfoLabel As Label
         ''' <summary>
         ''' Nothing here is distinct from zero, so a screen without an ID can be told apart from ID
         ''' 0.
         ''' </summary>
-        Property AppScreenID As Integer? Implements IFields.AppScreenID
-        Property Tabs As TabStrip Implements IFields.Tabs
-        Property MainTab As Tab Implements IFields.MainTab
-        Property SalesOrderLineTab As Tab Implements IFields.SalesOrderLineTab
-        Property DispatchOrderStockLocation_StockCageTab As Tab Implements IFields.DispatchOrderStockLocation_StockCageTab
-        Property StockLocation_DispatchPalletTab As Tab Implements IFields.StockLocation_DispatchPalletTab
-        Property DispatchLoadOrderTab As Tab Implements IFields.DispatchLoadOrderTab
-        Property DispatchOrderFileTab As Tab Implements IFields.DispatchOrderFileTab
-        Property MainSaveButton As Button Implements IFields.MainSaveButton
-        Property MainCancelButton As Button Implements IFields.MainCancelButton
-        Property DispatchOrderFileSaveButton As Button Implements IFields.DispatchOrderFileSaveButton
-        Property DispatchOrderFileCancelButton As Button Implements IFields.DispatchOrderFileCancelButton
-        Property DispatchOrder_CompleteButton As Button Implements IFields.DispatchOrder_CompleteButton
-        Property DispatchOrder_CancelButton As Button Implements IFields.DispatchOrder_CancelButton
-        Property AddFileRefButton As Button Implements IFields.AddFileRefButton
-        Property EditSalesOrderLine_DispatchApprovalButton As Button Implements IFields.EditSalesOrderLine_DispatchApprovalButton
-        Property EditSalesOrderLine_UndoDispatchApprovalButton As Button Implements IFields.EditSalesOrderLine_UndoDispatchApprovalButton
-        Property EditDispatchOrder_ProcessingButton As Button Implements IFields.EditDispatchOrder_ProcessingButton
-        Property ExportDispatchOrderReportButton As Button Implements IFields.ExportDispatchOrderReportButton
-        Property Main_EditDispatchOrder_AvailableToProcessButton As Button Implements IFields.Main_EditDispatchOrder_AvailableToProcessButton
-        Property Main_ViewMovementButton As Button Implements IFields.Main_ViewMovementButton
-        Property Main_EditAddressButton As Button Implements IFields.Main_EditAddressButton
-        Property Main_AddDispatchOrderAssetTypeButton As Button Implements IFields.Main_AddDispatchOrderAssetTypeButton
-        Property SalesOrderLine_ExportDispatchOrder_AssetButton As Button Implements IFields.SalesOrderLine_ExportDispatchOrder_AssetButton
-        Property SalesOrderLine_EditExcelImport_DispatchOrderButton As Button Implements IFields.SalesOrderLine_EditExcelImport_DispatchOrderButton
-        Property SalesOrderLine_EditDispatchOrderImportButton As Button Implements IFields.SalesOrderLine_EditDispatchOrderImportButton
-        Property SalesOrderLine_EditExcelImport_UndoDispatchApprovalButton As Button Implements IFields.SalesOrderLine_EditExcelImport_UndoDispatchApprovalButton
+        Property AppScreenID As Integer?
+        Property Tabs As TabStrip
+        Property MainTab As Tab
+        Property SalesOrderLineTab As Tab
+        Property DispatchOrderStockLocation_StockCageTab As Tab
+        Property StockLocation_DispatchPalletTab As Tab
+        Property DispatchLoadOrderTab As Tab
+        Property DispatchOrderFileTab As Tab
+        Property MainSaveButton As Button
+        Property MainCancelButton As Button
+        Property DispatchOrderFileSaveButton As Button
+        Property DispatchOrderFileCancelButton As Button
+        Property DispatchOrder_CompleteButton As Button
+        Property DispatchOrder_CancelButton As Button
+        Property AddFileRefButton As Button
+        Property EditSalesOrderLine_DispatchApprovalButton As Button
+        Property EditSalesOrderLine_UndoDispatchApprovalButton As Button
+        Property EditDispatchOrder_ProcessingButton As Button
+        Property ExportDispatchOrderReportButton As Button
+        Property Main_EditDispatchOrder_AvailableToProcessButton As Button
+        Property Main_ViewMovementButton As Button
+        Property Main_EditAddressButton As Button
+        Property Main_AddDispatchOrderAssetTypeButton As Button
+        Property SalesOrderLine_ExportDispatchOrder_AssetButton As Button
+        Property SalesOrderLine_EditExcelImport_DispatchOrderButton As Button
+        Property SalesOrderLine_EditDispatchOrderImportButton As Button
+        Property SalesOrderLine_EditExcelImport_UndoDispatchApprovalButton As Button
 
         ' ReSharper restore PossibleMultipleEnumeration
 

@@ -23,17 +23,17 @@ Namespace DispatchOrderImport.Details
         ''' <summary>
         ''' Assigned last in the constructor, after both tabs exist.
         ''' </summary>
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property Tabs As TabStrip
         ''' <summary>Header panel title label.</summary>
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+        Public Property HeaderPanelTitleLabel As Label
 
         ''' <summary>Header panel sub-title label.</summary>
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelSubTitleLabel As Label
 
         ''' <summary>Header panel user information label.</summary>
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelUserInfoLabel As Label
 
-        Public Property AppScreenID As Integer? = 5639 Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 5639
 
         Public Property DispatchOrder_ValidImportTab As Tab
         Public Property DispatchOrder_InvalidImportTab As Tab

@@ -407,21 +407,21 @@ Namespace DispatchOrder_Processing.Details
         ''' These members implement IFields. The tabs, buttons, filters and grids declared after
         ''' Tabs are public but outside the interface.
         ''' </summary>
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-        Public Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Filter_ValidationLabel
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label
         ''' <summary>
         ''' The only state member here with a non-Nothing default. It is exposed through IFields.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 5655 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
-        Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
+        Public Property AppScreenID As Integer? = 5655
+        Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip
         Public Property MainTab As RalnoRo.WinForms.Layout.Tabs.Tab
         Public Property Movement_DispatchOrderProcessedTab As RalnoRo.WinForms.Layout.Tabs.Tab
         Public Property AddSalesOrderLine_DispatchOrderProcessingButton As RalnoRo.WinForms.Controls.Buttons.Button

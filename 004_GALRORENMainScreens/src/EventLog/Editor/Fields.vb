@@ -20,9 +20,9 @@ Namespace EventLog.Editor
 Public Class Fields
     Implements RalnoRo.WinForms.Interfaces.IFields
     Private ReadOnly _cfg As Configuration
-    Public Property HeaderPanelTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Label
+    Public Property HeaderPanelSubTitleLabel As Label
+    Public Property HeaderPanelUserInfoLabel As Label
 
     Public Property AppScreenID() As Integer? = 4015
     Public Property MainCancelButton As Button

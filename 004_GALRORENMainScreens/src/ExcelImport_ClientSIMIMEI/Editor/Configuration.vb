@@ -525,13 +525,13 @@ Namespace ExcelImport_ClientSIMIMEI.Editor
             ImportProgressTextBox.ControlPermissions.DesignPermissionType = PermissionType.Add
         End Sub
 
-        Public Property AppScreenID As Integer? = 5871 Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 5871
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-        Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-        Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
+        Public Property MainSaveButton As Button
+        Public Property MainCancelButton As Button
         ''' <summary>
         ''' If these class fields are populated with a database value they initialise the controls in the Select event as well as the screen data cache
         ''' </summary>

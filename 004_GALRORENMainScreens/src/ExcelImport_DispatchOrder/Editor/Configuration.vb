@@ -393,10 +393,10 @@ Public Class Fields
 
   Private ReadOnly _cfg As Configuration
 
-  Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-  Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-  Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-  Public Property AppScreenID As Integer? = 5638 Implements IFields.AppScreenID
+  Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+  Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+  Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
+  Public Property AppScreenID As Integer? = 5638
 
   Public Property MainSaveButton As Controls.Buttons.Button
   Public Property MainCancelButton As Controls.Buttons.Button

@@ -56,17 +56,17 @@ Public Class Fields
         ImportProgressTextBox.ControlPermissions.DesignPermissionType = PermissionType.AlwaysReadOnlyEvenIfHasWrite
     End Sub
 
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel As Label
 
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel As Label
 
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel As Label
 
-    Public Property AppScreenID As Integer? = 4115 Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 4115
 
-    Public Property MainSaveButton As Button Implements IFields.MainSaveButton
+    Public Property MainSaveButton As Button
 
-    Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+    Public Property MainCancelButton As Button
 
     ''' <summary>
     ''' Both order properties start as Nothing and are not set in this class.

@@ -35,10 +35,10 @@ Namespace ExcelImport_SalesOrderTransferLine.Editor
             ImportProgressTextBox.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.Visible
         End Sub
 
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-        Public Property AppScreenID As Integer? = 4799 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property AppScreenID As Integer? = 4799
 
         Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
         Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button

@@ -341,26 +341,26 @@ Namespace FailureCategory.List
 #Region " Props "
 
 
-        Public Property HeaderPanelTitleLabel As WinForms.Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As WinForms.Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As WinForms.Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-        Public Property FilterPanelClearButton As WinForms.Controls.Buttons.Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As WinForms.Controls.Buttons.Button Implements IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As WinForms.Controls.Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As WinForms.Controls.Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As WinForms.Controls.Buttons.Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As WinForms.Controls.Buttons.Button Implements IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As WinForms.Controls.Labels.Label Implements IFields.Filter_ValidationLabel
+        Public Property HeaderPanelTitleLabel As WinForms.Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As WinForms.Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As WinForms.Controls.Labels.Label
+        Public Property FilterPanelClearButton As WinForms.Controls.Buttons.Button
+        Public Property FilterPanelFilterButton As WinForms.Controls.Buttons.Button
+        Public Property FilterPanelExpandedFilterLabel As WinForms.Controls.Labels.Label
+        Public Property FilterPanelCollapsedFilterLabel As WinForms.Controls.Labels.Label
+        Public Property FilterPanelCollapseButton As WinForms.Controls.Buttons.Button
+        Public Property FilterPanelExpandButton As WinForms.Controls.Buttons.Button
+        Public Property Filter_ValidationLabel As WinForms.Controls.Labels.Label
         ''' <summary>
         ''' Because this is an initializer, the value is already in place when the constructor body
         ''' runs.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 4357 Implements IFields.AppScreenID
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property AppScreenID As Integer? = 4357
+        Public Property Tabs As TabStrip
         ''' <summary>
         ''' This property is exposed to IFields under the member name Tab, not GridTab.
         ''' </summary>
-        Public Property GridTab As Tab Implements IFields.Tab
+        Public Property GridTab As Tab
         ''' <summary>
         ''' From here down, the properties are not part of IFields. Code that reaches them must hold
         ''' a Fields reference, not the interface.
@@ -371,7 +371,7 @@ Namespace FailureCategory.List
         Public Property ServiceItemTypeIDFilterComboBox_Label As WinForms.Controls.Labels.Label
         Public Property DBSearchTextFilterTextBox As WinForms.Controls.TextBoxes.NonMaskedTextBox
         Public Property DBSearchTextFilterTextBox_Label As WinForms.Controls.Labels.Label
-        Public Property Grid As Grid Implements IFields.Grid
+        Public Property Grid As Grid
 
 #End Region
 

@@ -142,12 +142,12 @@ Namespace FileRef.Editor
 
       End Sub
 
-      Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-      Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-      Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-      Property AppScreenID As System.Int32? = 4757 Implements IFields.AppScreenID
-      Property MainSaveButton As Button Implements IFields.MainSaveButton
-      Property MainCancelButton As Button Implements IFields.MainCancelButton
+      Property HeaderPanelTitleLabel As Label
+      Property HeaderPanelSubTitleLabel As Label
+      Property HeaderPanelUserInfoLabel As Label
+      Property AppScreenID As System.Int32? = 4757
+      Property MainSaveButton As Button
+      Property MainCancelButton As Button
       Property MainDeleteButton As Button
 
       ''' <summary>

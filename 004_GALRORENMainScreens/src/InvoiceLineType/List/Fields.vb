@@ -144,15 +144,15 @@ Public Class Fields : Implements IFields
     End Sub
 
 
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel As Label
 
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel As Label
 
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel As Label
 
-    Public Property AppScreenID As Integer? Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer?
 
-    Public Property Tabs As TabStrip Implements IFields.Tabs
+    Public Property Tabs As TabStrip
 
     Public Property GridTab As Tab
 

@@ -26,9 +26,9 @@ Public Class Fields
 
 #Region "Header Panel"
 
-    Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Labels.Label
+    Public Property HeaderPanelSubTitleLabel As Labels.Label
+    Public Property HeaderPanelUserInfoLabel As Labels.Label
 
 #End Region
 

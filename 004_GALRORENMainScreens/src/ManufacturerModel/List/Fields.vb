@@ -22,18 +22,18 @@ Public Class Fields
 
 #Region " Screen Fields "
     'not optional
-    Property HeaderPanelTitleLabel As Label Implements Interfaces.IFields.HeaderPanelTitleLabel
-    Property HeaderPanelSubTitleLabel As Label Implements Interfaces.IFields.HeaderPanelSubTitleLabel
-    Property HeaderPanelUserInfoLabel As Label Implements Interfaces.IFields.HeaderPanelUserInfoLabel
+    Property HeaderPanelTitleLabel As Label
+    Property HeaderPanelSubTitleLabel As Label
+    Property HeaderPanelUserInfoLabel As Label
 
     'optional
-    Property FilterPanelClearButton As Button Implements Interfaces.IFields.FilterPanelClearButton
-    Property FilterPanelFilterButton As Button Implements Interfaces.IFields.FilterPanelFilterButton
-    Property FilterPanelExpandedFilterLabel As Label Implements Interfaces.IFields.FilterPanelExpandedFilterLabel
-    Property FilterPanelCollapsedFilterLabel As Label Implements Interfaces.IFields.FilterPanelCollapsedFilterLabel
-    Property FilterPanelCollapseButton As Button Implements Interfaces.IFields.FilterPanelCollapseButton
-    Property FilterPanelExpandButton As Button Implements Interfaces.IFields.FilterPanelExpandButton
-    Property Filter_ValidationLabel As Label Implements Interfaces.IFields.Filter_ValidationLabel
+    Property FilterPanelClearButton As Button
+    Property FilterPanelFilterButton As Button
+    Property FilterPanelExpandedFilterLabel As Label
+    Property FilterPanelCollapsedFilterLabel As Label
+    Property FilterPanelCollapseButton As Button
+    Property FilterPanelExpandButton As Button
+    Property Filter_ValidationLabel As Label
 #End Region
 
     ''' <summary>
@@ -162,7 +162,7 @@ Public Class Fields
 
 #Region " Screen and Module Properties "
     'NOT OPTIONAL
-    Public Property AppScreenID As Integer? = 5523 Implements Interfaces.IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 5523
 
 #Region " Tabs "
     ''' <summary>

@@ -322,29 +322,29 @@ Namespace Movement.List
       '
 
 
-      Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-      Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-      Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
+      Public Property FilterPanelExpandedFilterLabel As Label
+      Public Property FilterPanelCollapseButton As Button
+      Public Property FilterPanelCollapsedFilterLabel As Label
 
 
-      Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
+      Public Property FilterPanelExpandButton As Button
 
 
-      Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-      Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-      Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+      Public Property FilterPanelFilterButton As Button
+      Public Property FilterPanelClearButton As Button
+      Public Property Filter_ValidationLabel As Label
 
       '
       ' Global List Options
       '
 
-      Public Property AppScreenID As Integer? = 5663 Implements IFields.AppScreenID
-      Public Property Tabs As TabStrip Implements IFields.Tabs
-      Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-      Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-      Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+      Public Property AppScreenID As Integer? = 5663
+      Public Property Tabs As TabStrip
+      Public Property HeaderPanelTitleLabel As Label
+      Public Property HeaderPanelSubTitleLabel As Label
+      Public Property HeaderPanelUserInfoLabel As Label
 
-      Public Property GridTab As Tab Implements IFields.GridTab
+      Public Property GridTab As Tab
 
       ''' <summary>
       ''' Not part of IFields, like the filter boxes and the grid below, so code holding only an

@@ -260,24 +260,24 @@ Namespace Movement_CheckedIn.Details
             Tabs.UseCustomKeyHandlers(_cfg)
         End Sub
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-        Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
+        Public Property FilterPanelClearButton As Button
+        Public Property FilterPanelFilterButton As Button
+        Public Property FilterPanelExpandedFilterLabel As Label
+        Public Property FilterPanelCollapsedFilterLabel As Label
+        Public Property FilterPanelCollapseButton As Button
+        Public Property FilterPanelExpandButton As Button
+        Public Property Filter_ValidationLabel As Label
 
         ''' <summary>
         ''' The initializer runs before the constructor body, so the value is in place even while
         ''' the controls are being built.
         ''' </summary>
         Public Property AppScreenID As Integer? = 5484
-        Public Property Tabs As TabStrip Implements IFields.Tabs
-        Public Property GridTab As Tab Implements IFields.GridTab
+        Public Property Tabs As TabStrip
+        Public Property GridTab As Tab
         ''' <summary>
         ''' Not part of IFields. Like the filter check boxes below, it can only be reached through
         ''' the concrete Fields type.
@@ -288,7 +288,7 @@ Namespace Movement_CheckedIn.Details
         Public Property IsRecentFilterCheckBox_Label As Label
         Public Property IsCurrentUserFilterCheckBox As CheckBox
         Public Property IsCurrentUserFilterCheckBox_Label As Label
-        Public Property Grid As Grid Implements IFields.Grid
+        Public Property Grid As Grid
 
         ''' <summary>
         ''' Holds only Shared properties, so there is one set of columns for the whole process, not

@@ -188,7 +188,7 @@ Namespace NominalCode.List
 
     ''Layout Containers
     ''Properties
-    Public Property Tabs As WinForms.Layout.Tabs.TabStrip Implements WinForms.Interfaces.IFields.Tabs
+    Public Property Tabs As WinForms.Layout.Tabs.TabStrip
     Public Property GridTab As WinForms.Layout.Tabs.Tab
 
 
@@ -199,34 +199,34 @@ Namespace NominalCode.List
     Public Property IsActiveFilterCheckBox As WinForms.Controls.CheckBoxes.CheckBox
     Public Property IsActiveFilterCheckBox_Label As WinForms.Controls.Labels.Label
 
-    Public Property Grid As WinForms.Controls.Grids.Grid Implements WinForms.Interfaces.IFields.Grid
+    Public Property Grid As WinForms.Controls.Grids.Grid
 
 #End Region
 
 
 #Region " Private Shared Property "
 
-    Public Property AppScreenID As Integer? Implements WinForms.Interfaces.IFields.AppScreenID
+    Public Property AppScreenID As Integer?
     Private ReadOnly _cfg As Configuration
 
 
-    Public Property HeaderPanelTitleLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As WinForms.Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As WinForms.Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As WinForms.Controls.Labels.Label
 
-    Public Property FilterPanelClearButton As WinForms.Controls.Buttons.Button Implements WinForms.Interfaces.IFields.FilterPanelClearButton
-    Public Property FilterPanelFilterButton As WinForms.Controls.Buttons.Button Implements WinForms.Interfaces.IFields.FilterPanelFilterButton
-    Public Property FilterPanelExpandedFilterLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
-    Public Property FilterPanelCollapseButton As WinForms.Controls.Buttons.Button Implements WinForms.Interfaces.IFields.FilterPanelCollapseButton
-    Public Property FilterPanelExpandButton As WinForms.Controls.Buttons.Button Implements WinForms.Interfaces.IFields.FilterPanelExpandButton
+    Public Property FilterPanelClearButton As WinForms.Controls.Buttons.Button
+    Public Property FilterPanelFilterButton As WinForms.Controls.Buttons.Button
+    Public Property FilterPanelExpandedFilterLabel As WinForms.Controls.Labels.Label
+    Public Property FilterPanelCollapsedFilterLabel As WinForms.Controls.Labels.Label
+    Public Property FilterPanelCollapseButton As WinForms.Controls.Buttons.Button
+    Public Property FilterPanelExpandButton As WinForms.Controls.Buttons.Button
 
 #End Region
 
 
 #Region " Validation Labels "
 
-    Public Property Filter_ValidationLabel As WinForms.Controls.Labels.Label Implements WinForms.Interfaces.IFields.Filter_ValidationLabel
+    Public Property Filter_ValidationLabel As WinForms.Controls.Labels.Label
 
 #End Region
 

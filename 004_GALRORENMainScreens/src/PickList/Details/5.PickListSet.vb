@@ -532,19 +532,19 @@ Namespace PickList.Details
         ' HEADER 
         '
 
-        Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
+        Public Property HeaderPanelTitleLabel As Labels.Label
 
-        Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelSubTitleLabel As Labels.Label
 
-        Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelUserInfoLabel As Labels.Label
 
         ''' <summary>
         ''' Auto-property initialisers, like this one and those under ViewModel Fields, run before
         ''' the constructor body. So the values are already in place when the constructor starts.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 5603 Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 5603
 
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property Tabs As TabStrip
 
         '====================================================================================================================================================
 

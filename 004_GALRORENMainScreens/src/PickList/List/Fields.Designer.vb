@@ -343,21 +343,21 @@ Namespace PickList.List
 
 #Region " Properties "
 
-        Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-        Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-        Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelClearButton
-        Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelFilterButton
-        Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
-        Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
-        Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapseButton
-        Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandButton
-        Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Filter_ValidationLabel
+        Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Property AppScreenID As Integer? = 5602 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+        Property AppScreenID As Integer? = 5602
 
-        Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
-        Property GridTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.GridTab
+        Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip
+        Property GridTab As RalnoRo.WinForms.Layout.Tabs.Tab
 
         Property AddPickListButton As RalnoRo.WinForms.Controls.Buttons.Button
         Property ExportPickListListButton As RalnoRo.WinForms.Controls.Buttons.Button

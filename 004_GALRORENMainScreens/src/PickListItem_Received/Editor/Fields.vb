@@ -10,11 +10,11 @@ Namespace PickListItem_Received.Editor
 
 #Region "Property: HeaderTitle/SubTitle Containers"
 
-		Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
+		Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-		Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+		Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-		Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+		Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
 #End Region
 
@@ -24,7 +24,7 @@ Namespace PickListItem_Received.Editor
 		''' Fixed screen identifier exposed through IFields; it is nullable but always starts with a
 		''' value here.
 		''' </summary>
-		Public Property AppScreenID As Integer? = 5611 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+		Public Property AppScreenID As Integer? = 5611
 
 #End Region
 

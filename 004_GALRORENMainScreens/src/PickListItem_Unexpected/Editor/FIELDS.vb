@@ -16,9 +16,9 @@ Namespace PickListItem_Unexpected.Editor
 
 #Region "** General "
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+        Public Property HeaderPanelTitleLabel As Label
 
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelSubTitleLabel As Label
 
         Public Property HeaderPanelUserInfoLabel As Label
 

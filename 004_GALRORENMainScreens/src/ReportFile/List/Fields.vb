@@ -24,29 +24,29 @@ Namespace ReportFile.List
         Implements IFields
 
 #Region "Header Panel Fields"
-        Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
 #End Region
 
 #Region "Filter Panel Fields"
-        Public Property FilterPanelClearButton As Buttons.Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Buttons.Button Implements IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Buttons.Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Buttons.Button Implements IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As Controls.Labels.Label Implements IFields.Filter_ValidationLabel
+        Public Property FilterPanelClearButton As Buttons.Button
+        Public Property FilterPanelFilterButton As Buttons.Button
+        Public Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property FilterPanelCollapseButton As Buttons.Button
+        Public Property FilterPanelExpandButton As Buttons.Button
+        Public Property Filter_ValidationLabel As Controls.Labels.Label
         ''' <summary>
         ''' Used to determine which validation to perform for filter when user clicks Filter button
         ''' </summary>
-        Public Property AppScreenID As Integer? Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer?
 
 #End Region
 
 #Region "Tab Fields"
-        Public Property Tabs As TabStrip Implements IFields.Tabs
-        Public Property GridTab As Tab Implements IFields.GridTab
+        Public Property Tabs As TabStrip
+        Public Property GridTab As Tab
 #End Region
 
 #Region "Grid Tab Fields"
@@ -76,7 +76,7 @@ Namespace ReportFile.List
             Public Shared Property LastUpdatedDateTime As GridColumn
             Public Shared Property GridDropdownButton As GridColumn
         End Structure
-        Public Property Grid As Grid Implements IFields.Grid
+        Public Property Grid As Grid
 
 #End Region
 

@@ -27,36 +27,36 @@ Public Class Fields
 
     Private ReadOnly _cfg As Configuration
 
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel As Label
 
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel As Label
 
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel As Label
 
-    Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
+    Public Property FilterPanelClearButton As Button
 
-    Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
+    Public Property FilterPanelFilterButton As Button
 
-    Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
+    Public Property FilterPanelExpandedFilterLabel As Label
 
-    Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
+    Public Property FilterPanelCollapsedFilterLabel As Label
 
-    Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
+    Public Property FilterPanelCollapseButton As Button
 
-    Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
+    Public Property FilterPanelExpandButton As Button
 
-    Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+    Public Property Filter_ValidationLabel As Label
 
-    Public Property AppScreenID As Integer? = 5984 Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 5984
 
-    Public Property Tabs As TabStrip Implements IFields.Tabs
-    Public Property GridTab As Tab Implements IFields.GridTab
+    Public Property Tabs As TabStrip
+    Public Property GridTab As Tab
 
-    Public Property GridSaveButton As Button Implements IFields.GridSaveButton
-    Public Property GridCancelButton As Button Implements IFields.GridCancelButton
-    Public Property IsActiveFilterCheckBox As CheckBox Implements IFields.IsActiveFilterCheckBox
-    Public Property IsActiveFilterCheckBox_Label As Label Implements IFields.IsActiveFilterCheckBox_Label
-    Public Property Grid As Grid Implements IFields.Grid
+    Public Property GridSaveButton As Button
+    Public Property GridCancelButton As Button
+    Public Property IsActiveFilterCheckBox As CheckBox
+    Public Property IsActiveFilterCheckBox_Label As Label
+    Public Property Grid As Grid
 
     Public Sub New(configuration As Configuration)
         _cfg = configuration

@@ -15,9 +15,9 @@ Partial Public Class Fields
     ''' These auto-properties start as Nothing and hold no control until one is assigned, so reading
     ''' one earlier returns Nothing.
     ''' </summary>
-    Public Property TriageConsignmentReportSentTextTextBox As CS.TextBoxes.NonMaskedTextBox Implements IFields.TriageConsignmentReportSentTextTextBox
-    Public Property TriageOriginatorReportSentTextTextBox_Label As CS.Labels.Label Implements IFields.TriageOriginatorReportSentTextTextBox_Label
-    Public Property TriageOriginatorReportSentTextTextBox As CS.TextBoxes.NonMaskedTextBox Implements IFields.TriageOriginatorReportSentTextTextBox
+    Public Property TriageConsignmentReportSentTextTextBox As CS.TextBoxes.NonMaskedTextBox
+    Public Property TriageOriginatorReportSentTextTextBox_Label As CS.Labels.Label
+    Public Property TriageOriginatorReportSentTextTextBox As CS.TextBoxes.NonMaskedTextBox
 #End Region
 
 
@@ -26,11 +26,11 @@ Partial Public Class Fields
     ''' Each property is bound by Implements to an IFields member, so renaming or retyping it
     ''' requires the matching interface member to change too.
     ''' </summary>
-    Public Property SalesOrderLineGrid As RalnoRo.WinForms.Controls.Grids.Grid Implements IFields.SalesOrderLineGrid
-    Public Property SalesOrderTransferLineGrid As RalnoRo.WinForms.Controls.Grids.Grid Implements IFields.SalesOrderTransferLineGrid
-    Public Property StockLocation_DeliveryPalletGrid As RalnoRo.WinForms.Controls.Grids.Grid Implements IFields.StockLocation_DeliveryPalletGrid
-    Public Property SalesOrderAssetTypeGrid As RalnoRo.WinForms.Controls.Grids.Grid Implements IFields.SalesOrderAssetTypeGrid
-    Public Property SalesOrderFileGrid As RalnoRo.WinForms.Controls.Grids.Grid Implements IFields.SalesOrderFileGrid
+    Public Property SalesOrderLineGrid As RalnoRo.WinForms.Controls.Grids.Grid
+    Public Property SalesOrderTransferLineGrid As RalnoRo.WinForms.Controls.Grids.Grid
+    Public Property StockLocation_DeliveryPalletGrid As RalnoRo.WinForms.Controls.Grids.Grid
+    Public Property SalesOrderAssetTypeGrid As RalnoRo.WinForms.Controls.Grids.Grid
+    Public Property SalesOrderFileGrid As RalnoRo.WinForms.Controls.Grids.Grid
 #End Region
 
 End Class

@@ -42,14 +42,14 @@ Namespace SalesOrder.Editor
 
 #Region " Public Properties "
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
 
         Public Property AppScreenID As Integer? = 4067
 
-        Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-        Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+        Public Property MainSaveButton As Button
+        Public Property MainCancelButton As Button
 
         ''' <summary>
         ''' Defines the order as a non-conformance when set to TRUE

@@ -33,16 +33,16 @@ Namespace SalesOrder.List
 
 #Region "Common Properties"
 
-		Public Property HeaderPanelTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-		Public Property HeaderPanelSubTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-		Public Property HeaderPanelUserInfoLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-		Public Property FilterPanelClearButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelClearButton
-		Public Property FilterPanelFilterButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelFilterButton
-		Public Property FilterPanelExpandedFilterLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
-		Public Property FilterPanelCollapsedFilterLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
-		Public Property FilterPanelCollapseButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapseButton
-		Public Property FilterPanelExpandButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandButton
-		Public Property Filter_ValidationLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.Filter_ValidationLabel
+		Public Property HeaderPanelTitleLabel As Label
+		Public Property HeaderPanelSubTitleLabel As Label
+		Public Property HeaderPanelUserInfoLabel As Label
+		Public Property FilterPanelClearButton As Button
+		Public Property FilterPanelFilterButton As Button
+		Public Property FilterPanelExpandedFilterLabel As Label
+		Public Property FilterPanelCollapsedFilterLabel As Label
+		Public Property FilterPanelCollapseButton As Button
+		Public Property FilterPanelExpandButton As Button
+		Public Property Filter_ValidationLabel As Label
 
 
 		Public Property AppScreenID As Integer? = 4045

@@ -158,15 +158,15 @@ Public Class Fields
 
     End Sub
 
-    Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelTitleLabel As Labels.Label
+    Public Property HeaderPanelSubTitleLabel As Labels.Label
     ''' <summary>
     ''' Not created in the constructor, so it is still Nothing after construction.
     ''' </summary>
-    Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-    Public Property AppScreenID As Nullable(Of Integer) = 4047 Implements IFields.AppScreenID
-    Public Property MainSaveButton As Buttons.Button Implements IFields.MainSaveButton
-    Public Property MainCancelButton As Buttons.Button Implements IFields.MainCancelButton
+    Public Property HeaderPanelUserInfoLabel As Labels.Label
+    Public Property AppScreenID As Nullable(Of Integer) = 4047
+    Public Property MainSaveButton As Buttons.Button
+    Public Property MainCancelButton As Buttons.Button
     ''' <summary>
     ''' These identifiers are nullable and are not assigned in the constructor, so each starts as
     ''' Nothing.

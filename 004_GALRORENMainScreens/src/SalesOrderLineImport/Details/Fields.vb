@@ -178,13 +178,13 @@ Public Class Fields
         Me.Tabs.UseCustomKeyHandlers(_cfg)
     End Sub
 
-    Public Property AppScreenID As Integer? = 4134 Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 4134
 
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Label
+    Public Property HeaderPanelSubTitleLabel As Label
+    Public Property HeaderPanelUserInfoLabel As Label
 
-    Public Property Tabs As TabStrip Implements IFields.Tabs
+    Public Property Tabs As TabStrip
 
     Public Property SalesOrderLine_ValidImportTab As Tab
     Public Property SalesOrderLine_InvalidImportTab As Tab

@@ -17,14 +17,14 @@ Namespace SalesOrderLine_AssetSerialNo.Editor
     Private ReadOnly _cfg As Configuration
 
     'ScreenHeader Controls
-    Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-    Public Property AppScreenID As Integer? = 5729 Implements IFields.AppScreenID
+    Public Property HeaderPanelTitleLabel As Labels.Label
+    Public Property HeaderPanelSubTitleLabel As Labels.Label
+    Public Property HeaderPanelUserInfoLabel As Labels.Label
+    Public Property AppScreenID As Integer? = 5729
 
     'Standard AppScreen Actions
-    Public Property MainSaveButton As Buttons.Button Implements IFields.MainSaveButton
-    Public Property MainCancelButton As Buttons.Button Implements IFields.MainCancelButton
+    Public Property MainSaveButton As Buttons.Button
+    Public Property MainCancelButton As Buttons.Button
 
     Public Property SalesOrderLineID As Integer? = Nothing
 

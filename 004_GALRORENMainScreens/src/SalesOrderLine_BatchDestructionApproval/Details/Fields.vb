@@ -33,27 +33,27 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
 
     Private ReadOnly _cfg As Configuration
 
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-    Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-    Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-    Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-    Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-    Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
-    Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+    Public Property HeaderPanelTitleLabel As Label
+    Public Property HeaderPanelSubTitleLabel As Label
+    Public Property HeaderPanelUserInfoLabel As Label
+    Public Property FilterPanelClearButton As Button
+    Public Property FilterPanelFilterButton As Button
+    Public Property FilterPanelExpandedFilterLabel As Label
+    Public Property FilterPanelCollapsedFilterLabel As Label
+    Public Property FilterPanelCollapseButton As Button
+    Public Property FilterPanelExpandButton As Button
+    Public Property Filter_ValidationLabel As Label
 
     ''' <summary>
     ''' The screen ID is nullable to fit IFields, but this screen starts with a fixed value.
     ''' </summary>
-    Public Property AppScreenID As Integer? = 5449 Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 5449
 
-    Public Property Tabs As TabStrip Implements IFields.Tabs
+    Public Property Tabs As TabStrip
 
-    Public Property MainTab As Tab Implements IFields.MainTab
-    Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-    Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+    Public Property MainTab As Tab
+    Public Property MainSaveButton As Button
+    Public Property MainCancelButton As Button
 
     Public Property ViewSalesOrderLine_BatchDestructionButton As Button
     Public Property EditExcelImport_DestructionApprovalButton As Button
@@ -124,7 +124,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
     Public Property HasDestructionApprovalImport As Boolean? = Nothing
     Public Property HasNoDestructionApprovalImport As Boolean? = Nothing
 
-    Public Property Grid As Grid Implements IFields.Grid
+    Public Property Grid As Grid
 
     Public Sub New(configuration As Configuration)
 

@@ -363,28 +363,28 @@ Namespace SalesOrderLine_CheckIn.Editor
         ''' Only members marked Implements IFields can be reached through the interface. The other
         ''' flags and IDs in this class are visible only through the Fields type.
         ''' </summary>
-        Public Property CompositeConsignmentClientID() As Integer? Implements IFields.CompositeConsignmentClientID
-        Public Property CompositeSalesOrderID() As Integer? Implements IFields.CompositeSalesOrderID
-        Public Property FileRefID() As Integer? Implements IFields.FileRefID
-        Public Property IsCloseOnSave() As Boolean? Implements IFields.IsCloseOnSave
-        Public Property IsFromWorkReq() As Boolean? Implements IFields.IsFromWorkReq
-        Public Property IsServiceContractLookupComplete() As Boolean? Implements IFields.IsServiceContractLookupComplete
-        Public Property IsSIMRecoveredReq() As Boolean? Implements IFields.IsSIMRecoveredReq
-        Public Property IsStockCageAndLayerReq() As Boolean? Implements IFields.IsStockCageAndLayerReq
+        Public Property CompositeConsignmentClientID() As Integer?
+        Public Property CompositeSalesOrderID() As Integer?
+        Public Property FileRefID() As Integer?
+        Public Property IsCloseOnSave() As Boolean?
+        Public Property IsFromWorkReq() As Boolean?
+        Public Property IsServiceContractLookupComplete() As Boolean?
+        Public Property IsSIMRecoveredReq() As Boolean?
+        Public Property IsStockCageAndLayerReq() As Boolean?
         Public Property SalesOrderMode_IsTriageCheckInAndProcess As Boolean?
         Public Property SuggestedStockCageStockLocationID As Integer?
-        Public Property ConsignmentClientName() As String Implements IFields.ConsignmentClientName
+        Public Property ConsignmentClientName() As String
         ''' <summary>
         ''' This is a separate property from DeliveryPalletStockLocationID above, which is not part
         ''' of IFields. Nothing in this class keeps the two in step.
         ''' </summary>
-        Public Property DeliveryPalletLocationID() As Integer? Implements IFields.DeliveryPalletLocationID
-        Public Property DeliveryPalletStockLocationName() As String Implements IFields.DeliveryPalletStockLocationName
-        Public Property IsGasRegulator() As Boolean? Implements IFields.IsGasRegulator
-        Public Property IsRepatriation() As Boolean? Implements IFields.IsRepatriation
-        Public Property IsReverseRepair() As Boolean? Implements IFields.IsReverseRepair
-        Public Property SalesOrderID() As Integer? Implements IFields.SalesOrderID
-        Public Property ConsignmentClientID() As Integer? Implements IFields.ConsignmentClientID
+        Public Property DeliveryPalletLocationID() As Integer?
+        Public Property DeliveryPalletStockLocationName() As String
+        Public Property IsGasRegulator() As Boolean?
+        Public Property IsRepatriation() As Boolean?
+        Public Property IsReverseRepair() As Boolean?
+        Public Property SalesOrderID() As Integer?
+        Public Property ConsignmentClientID() As Integer?
 
 #End Region
 

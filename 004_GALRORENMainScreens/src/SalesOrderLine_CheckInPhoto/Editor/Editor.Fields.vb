@@ -339,16 +339,16 @@ Namespace SalesOrderLine_CheckInPhoto.Editor
         ''' These members satisfy IFields. Renaming them also requires changing the Implements
         ''' clauses.
         ''' </summary>
-        Public Property HeaderPanelTitleLabel As Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelTitleLabel As Labels.Label
+        Public Property HeaderPanelSubTitleLabel As Labels.Label
         ''' <summary>
         ''' The constructor never assigns this label, so it stays Nothing until something else sets
         ''' it.
         ''' </summary>
-        Public Property HeaderPanelUserInfoLabel As Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelUserInfoLabel As Labels.Label
 
-        Public Property MainSaveButton As Buttons.Button Implements WinForms.Interfaces.IFields.MainSaveButton
-        Public Property MainCancelButton As Buttons.Button Implements WinForms.Interfaces.IFields.MainCancelButton
+        Public Property MainSaveButton As Buttons.Button
+        Public Property MainCancelButton As Buttons.Button
         ''' <summary>
         ''' These four buttons are not IFields members, so code that reaches this class only through
         ''' IFields cannot see them.

@@ -19,11 +19,11 @@ Public Class Fields
 
 	Private ReadOnly _cfg As Configuration
 
-	Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-	Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-	Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-	Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-	Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+	Public Property HeaderPanelTitleLabel As Label
+	Public Property HeaderPanelSubTitleLabel As Label
+	Public Property HeaderPanelUserInfoLabel As Label
+	Public Property MainSaveButton As Button
+	Public Property MainCancelButton As Button
 
 	''' <summary>
 	''' AppScreenID starts with a value, while the asset, line and location values stay Nothing

@@ -15,13 +15,13 @@ Namespace SalesOrderLine_DispatchOrderProcessing.Editor
 
         Private ReadOnly _cfg As Configuration
 
-        Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
+        Property HeaderPanelTitleLabel As Labels.Label
+        Property HeaderPanelSubTitleLabel As Labels.Label
         ''' <summary>
         ''' Unlike the title and subtitle labels, this label is not created in the constructor, so
         ''' it is Nothing until something assigns it.
         ''' </summary>
-        Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+        Property HeaderPanelUserInfoLabel As Labels.Label
 
         ''' <summary>
         ''' Each control is created and assigned to its property first, and only then are its
@@ -383,76 +383,76 @@ Namespace SalesOrderLine_DispatchOrderProcessing.Editor
         ''' These are auto-implemented properties, so the constructor can assign them even though
         ''' they are declared after it.
         ''' </summary>
-        Property MainSaveButton As Buttons.Button Implements IFields.MainSaveButton
-        Property MainCancelButton As Buttons.Button Implements IFields.MainCancelButton
+        Property MainSaveButton As Buttons.Button
+        Property MainCancelButton As Buttons.Button
 
         ''' <summary>
         ''' AppScreenID is the only state value here that starts with a value rather than Nothing.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 5656 Implements IFields.AppScreenID
-        Public Property Main_AddStockLocationButton As Buttons.Button Implements IFields.Main_AddStockLocationButton
+        Public Property AppScreenID As Integer? = 5656
+        Public Property Main_AddStockLocationButton As Buttons.Button
         ''' <summary>
         ''' Nullable types keep "not loaded yet" (Nothing) apart from a real False or 0. Code
         ''' reading these values must check HasValue before using .Value, because .Value on an empty
         ''' Nullable throws InvalidOperationException.
         ''' </summary>
-        Public Property AssetID As Integer? = Nothing Implements IFields.AssetID
-        Public Property DispatchOrderID As Integer? = Nothing Implements IFields.DispatchOrderID
-        Public Property HasCheckInPhoto As Boolean? = Nothing Implements IFields.HasCheckInPhoto
-        Public Property IsAssetDispatchOrderAvailableToProcess As Boolean? = Nothing Implements IFields.IsAssetDispatchOrderAvailableToProcess
-        Public Property IsGasRegulator As Boolean? = Nothing Implements IFields.IsGasRegulator
-        Public Property SalesOrderLineID As Integer? = Nothing Implements IFields.SalesOrderLineID
-        Public Property StockCageStockLocationID As Integer? = Nothing Implements IFields.StockCageStockLocationID
-        Public Property TrafficLightID As Integer? = Nothing Implements IFields.TrafficLightID
-        Public Property IsDispatchLayer As Boolean? = Nothing Implements IFields.IsDispatchLayer
-        Public Property IsOverrideNoMoreDispatchOrderAsset As Boolean? = Nothing Implements IFields.IsOverrideNoMoreDispatchOrderAsset
-        Public Property LocationID As Integer? = Nothing Implements IFields.LocationID
-        Public Property LocationName As String = Nothing Implements IFields.LocationName
-        Public Property NewParentStockLocationName_IsInternal As Boolean? = Nothing Implements IFields.NewParentStockLocationName_IsInternal
-        Public Property ScreenDispatchOrderID As Integer? = Nothing Implements IFields.ScreenDispatchOrderID
-        Public Property ScreenStockCageStockLocationID As Integer? = Nothing Implements IFields.ScreenStockCageStockLocationID
-        Public Property SuggestedStockLocationID As Integer? = Nothing Implements IFields.SuggestedStockLocationID
-        Public Property WorkflowTypeTrafficlightID As Integer? = Nothing Implements IFields.WorkflowTypeTrafficlightID
-        Public Property AssetModelNameTextBox_Label As Labels.Label Implements IFields.AssetModelNameTextBox_Label
-        Public Property AssetModelNameTextBox As NonMaskedTextBox Implements IFields.AssetModelNameTextBox
-        Public Property AssetSerialNoTextBox_Label As Labels.Label Implements IFields.AssetSerialNoTextBox_Label
-        Public Property AssetSerialNoTextBox As NonMaskedTextBox Implements IFields.AssetSerialNoTextBox
-        Public Property AssetStatusNameTextBox_Label As Labels.Label Implements IFields.AssetStatusNameTextBox_Label
-        Public Property AssetStatusNameTextBox As NonMaskedTextBox Implements IFields.AssetStatusNameTextBox
-        Public Property AssetTypeNameTextBox_Label As Labels.Label Implements IFields.AssetTypeNameTextBox_Label
-        Public Property AssetTypeNameTextBox As NonMaskedTextBox Implements IFields.AssetTypeNameTextBox
-        Public Property ConsignmentClientNameTextBox_Label As Labels.Label Implements IFields.ConsignmentClientNameTextBox_Label
-        Public Property ConsignmentClientNameTextBox As NonMaskedTextBox Implements IFields.ConsignmentClientNameTextBox
-        Public Property CriticalFailureCategoryNameTextBox_Label As Labels.Label Implements IFields.CriticalFailureCategoryNameTextBox_Label
-        Public Property CriticalFailureCategoryNameTextBox As NonMaskedTextBox Implements IFields.CriticalFailureCategoryNameTextBox
-        Public Property DispatchOrderNoTextTextBox_Label As Labels.Label Implements IFields.DispatchOrderNoTextTextBox_Label
-        Public Property DispatchOrderNoTextTextBox As NonMaskedTextBox Implements IFields.DispatchOrderNoTextTextBox
-        Public Property ModelGroupNameTextBox_Label As Labels.Label Implements IFields.ModelGroupNameTextBox_Label
-        Public Property ModelGroupNameTextBox As NonMaskedTextBox Implements IFields.ModelGroupNameTextBox
-        Public Property OwnerClientNameTextBox_Label As Labels.Label Implements IFields.OwnerClientNameTextBox_Label
-        Public Property OwnerClientNameTextBox As NonMaskedTextBox Implements IFields.OwnerClientNameTextBox
-        Public Property ParentStockLocationFullNameTextBox_Label As Labels.Label Implements IFields.ParentStockLocationFullNameTextBox_Label
-        Public Property ParentStockLocationFullNameTextBox As NonMaskedTextBox Implements IFields.ParentStockLocationFullNameTextBox
-        Public Property ReturnReasonNameTextBox_Label As Labels.Label Implements IFields.ReturnReasonNameTextBox_Label
-        Public Property ReturnReasonNameTextBox As NonMaskedTextBox Implements IFields.ReturnReasonNameTextBox
-        Public Property ServiceContractFullNameTextBox_Label As Labels.Label Implements IFields.ServiceContractFullNameTextBox_Label
-        Public Property ServiceContractFullNameTextBox As NonMaskedTextBox Implements IFields.ServiceContractFullNameTextBox
-        Public Property StockLocationFullNameTextBox_Label As Labels.Label Implements IFields.StockLocationFullNameTextBox_Label
-        Public Property StockLocationFullNameTextBox As NonMaskedTextBox Implements IFields.StockLocationFullNameTextBox
-        Public Property CurrentStockCageStockLocationNameTextBox_Label As Labels.Label Implements IFields.CurrentStockCageStockLocationNameTextBox_Label
-        Public Property CurrentStockCageStockLocationNameTextBox As NonMaskedTextBox Implements IFields.CurrentStockCageStockLocationNameTextBox
-        Public Property LayerCountTextBox_Label As Labels.Label Implements IFields.LayerCountTextBox_Label
-        Public Property LayerCountTextBox As MaskedNumericTextBox(Of Integer) Implements IFields.LayerCountTextBox
-        Public Property NewLayerStockLocationNameTextBox_Label As Labels.Label Implements IFields.NewLayerStockLocationNameTextBox_Label
-        Public Property NewLayerStockLocationNameTextBox As NonMaskedTextBox Implements IFields.NewLayerStockLocationNameTextBox
-        Public Property NewParentStockLocationNameTextBox_Label As Labels.Label Implements IFields.NewParentStockLocationNameTextBox_Label
-        Public Property NewParentStockLocationNameTextBox As NonMaskedTextBox Implements IFields.NewParentStockLocationNameTextBox
-        Public Property SuggestedParentStockLocationFullNameTextBox_Label As Labels.Label Implements IFields.SuggestedParentStockLocationFullNameTextBox_Label
-        Public Property SuggestedParentStockLocationFullNameTextBox As NonMaskedTextBox Implements IFields.SuggestedParentStockLocationFullNameTextBox
-        Public Property SuggestedStockLocationNameTextBox_Label As Labels.Label Implements IFields.SuggestedStockLocationNameTextBox_Label
-        Public Property SuggestedStockLocationNameTextBox As NonMaskedTextBox Implements IFields.SuggestedStockLocationNameTextBox
-        Public Property WorkflowTypeNameTextBox_Label As Labels.Label Implements IFields.WorkflowTypeNameTextBox_Label
-        Public Property WorkflowTypeNameTextBox As NonMaskedTextBox Implements IFields.WorkflowTypeNameTextBox
+        Public Property AssetID As Integer? = Nothing
+        Public Property DispatchOrderID As Integer? = Nothing
+        Public Property HasCheckInPhoto As Boolean? = Nothing
+        Public Property IsAssetDispatchOrderAvailableToProcess As Boolean? = Nothing
+        Public Property IsGasRegulator As Boolean? = Nothing
+        Public Property SalesOrderLineID As Integer? = Nothing
+        Public Property StockCageStockLocationID As Integer? = Nothing
+        Public Property TrafficLightID As Integer? = Nothing
+        Public Property IsDispatchLayer As Boolean? = Nothing
+        Public Property IsOverrideNoMoreDispatchOrderAsset As Boolean? = Nothing
+        Public Property LocationID As Integer? = Nothing
+        Public Property LocationName As String = Nothing
+        Public Property NewParentStockLocationName_IsInternal As Boolean? = Nothing
+        Public Property ScreenDispatchOrderID As Integer? = Nothing
+        Public Property ScreenStockCageStockLocationID As Integer? = Nothing
+        Public Property SuggestedStockLocationID As Integer? = Nothing
+        Public Property WorkflowTypeTrafficlightID As Integer? = Nothing
+        Public Property AssetModelNameTextBox_Label As Labels.Label
+        Public Property AssetModelNameTextBox As NonMaskedTextBox
+        Public Property AssetSerialNoTextBox_Label As Labels.Label
+        Public Property AssetSerialNoTextBox As NonMaskedTextBox
+        Public Property AssetStatusNameTextBox_Label As Labels.Label
+        Public Property AssetStatusNameTextBox As NonMaskedTextBox
+        Public Property AssetTypeNameTextBox_Label As Labels.Label
+        Public Property AssetTypeNameTextBox As NonMaskedTextBox
+        Public Property ConsignmentClientNameTextBox_Label As Labels.Label
+        Public Property ConsignmentClientNameTextBox As NonMaskedTextBox
+        Public Property CriticalFailureCategoryNameTextBox_Label As Labels.Label
+        Public Property CriticalFailureCategoryNameTextBox As NonMaskedTextBox
+        Public Property DispatchOrderNoTextTextBox_Label As Labels.Label
+        Public Property DispatchOrderNoTextTextBox As NonMaskedTextBox
+        Public Property ModelGroupNameTextBox_Label As Labels.Label
+        Public Property ModelGroupNameTextBox As NonMaskedTextBox
+        Public Property OwnerClientNameTextBox_Label As Labels.Label
+        Public Property OwnerClientNameTextBox As NonMaskedTextBox
+        Public Property ParentStockLocationFullNameTextBox_Label As Labels.Label
+        Public Property ParentStockLocationFullNameTextBox As NonMaskedTextBox
+        Public Property ReturnReasonNameTextBox_Label As Labels.Label
+        Public Property ReturnReasonNameTextBox As NonMaskedTextBox
+        Public Property ServiceContractFullNameTextBox_Label As Labels.Label
+        Public Property ServiceContractFullNameTextBox As NonMaskedTextBox
+        Public Property StockLocationFullNameTextBox_Label As Labels.Label
+        Public Property StockLocationFullNameTextBox As NonMaskedTextBox
+        Public Property CurrentStockCageStockLocationNameTextBox_Label As Labels.Label
+        Public Property CurrentStockCageStockLocationNameTextBox As NonMaskedTextBox
+        Public Property LayerCountTextBox_Label As Labels.Label
+        Public Property LayerCountTextBox As MaskedNumericTextBox(Of Integer)
+        Public Property NewLayerStockLocationNameTextBox_Label As Labels.Label
+        Public Property NewLayerStockLocationNameTextBox As NonMaskedTextBox
+        Public Property NewParentStockLocationNameTextBox_Label As Labels.Label
+        Public Property NewParentStockLocationNameTextBox As NonMaskedTextBox
+        Public Property SuggestedParentStockLocationFullNameTextBox_Label As Labels.Label
+        Public Property SuggestedParentStockLocationFullNameTextBox As NonMaskedTextBox
+        Public Property SuggestedStockLocationNameTextBox_Label As Labels.Label
+        Public Property SuggestedStockLocationNameTextBox As NonMaskedTextBox
+        Public Property WorkflowTypeNameTextBox_Label As Labels.Label
+        Public Property WorkflowTypeNameTextBox As NonMaskedTextBox
 
     End Class
 

@@ -235,26 +235,26 @@ Public Class Fields
   ''' <summary>
   ''' Nullable, as IFields declares it. The constructor always sets it.
   ''' </summary>
-  Public Property AppScreenID As Integer? Implements IFields.AppScreenID
+  Public Property AppScreenID As Integer?
 
-  Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
+  Public Property HeaderPanelTitleLabel As Controls.Labels.Label
 
-  Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
+  Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
 
-  Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+  Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
 
-  Public Property FilterPanelClearButton As Controls.Buttons.Button Implements IFields.FilterPanelClearButton
-  Public Property FilterPanelFilterButton As Controls.Buttons.Button Implements IFields.FilterPanelFilterButton
+  Public Property FilterPanelClearButton As Controls.Buttons.Button
+  Public Property FilterPanelFilterButton As Controls.Buttons.Button
 
-  Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
+  Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label
 
-  Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
-  Public Property FilterPanelCollapseButton As Controls.Buttons.Button Implements IFields.FilterPanelCollapseButton
-  Public Property FilterPanelExpandButton As Controls.Buttons.Button Implements IFields.FilterPanelExpandButton
+  Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label
+  Public Property FilterPanelCollapseButton As Controls.Buttons.Button
+  Public Property FilterPanelExpandButton As Controls.Buttons.Button
 
-  Public Property Filter_ValidationLabel As Controls.Labels.Label Implements IFields.Filter_ValidationLabel
+  Public Property Filter_ValidationLabel As Controls.Labels.Label
 
-  Public Property Tabs As Layout.Tabs.TabStrip Implements IFields.Tabs
+  Public Property Tabs As Layout.Tabs.TabStrip
 
   ''' <summary>
   ''' The properties from here on are not part of IFields. Only code that knows this concrete Fields

@@ -201,18 +201,18 @@ Public Class Fields
 
     End Sub
 
-    Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-    Public Property FilterPanelClearButton As Buttons.Button Implements IFields.FilterPanelClearButton
-    Public Property FilterPanelFilterButton As Buttons.Button Implements IFields.FilterPanelFilterButton
-    Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
-    Public Property FilterPanelCollapseButton As Buttons.Button Implements IFields.FilterPanelCollapseButton
-    Public Property FilterPanelExpandButton As Buttons.Button Implements IFields.FilterPanelExpandButton
-    Public Property Filter_ValidationLabel As Controls.Labels.Label Implements IFields.Filter_ValidationLabel
-    Public Property AppScreenID As Integer? Implements IFields.AppScreenID
-    Public Property Tabs As TabStrip Implements IFields.Tabs
+    Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
+    Public Property FilterPanelClearButton As Buttons.Button
+    Public Property FilterPanelFilterButton As Buttons.Button
+    Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label
+    Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label
+    Public Property FilterPanelCollapseButton As Buttons.Button
+    Public Property FilterPanelExpandButton As Buttons.Button
+    Public Property Filter_ValidationLabel As Controls.Labels.Label
+    Public Property AppScreenID As Integer?
+    Public Property Tabs As TabStrip
     Public Property GridTab As Tab
     Public Property OriginatorClientIDFilterComboBox As ComboBoxes.ComboBox
     Public Property OriginatorClientIDFilterComboBox_Label As Controls.Labels.Label

@@ -22,15 +22,15 @@ Namespace SalesOrderLine_ForeignAssetDecisionReview.List
         ''' </summary>
         Private ReadOnly _cfg As Configuration
 
-        Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-        Public Property FilterPanelClearButton As Controls.Buttons.Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Controls.Buttons.Button Implements IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Controls.Buttons.Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Controls.Buttons.Button Implements IFields.FilterPanelExpandButton
+        Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
+        Public Property FilterPanelClearButton As Controls.Buttons.Button
+        Public Property FilterPanelFilterButton As Controls.Buttons.Button
+        Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label
+        Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label
+        Public Property FilterPanelCollapseButton As Controls.Buttons.Button
+        Public Property FilterPanelExpandButton As Controls.Buttons.Button
         ''' <summary>
         ''' This is not part of IFields. Only code that knows this class reaches it.
         ''' </summary>
@@ -40,9 +40,9 @@ Namespace SalesOrderLine_ForeignAssetDecisionReview.List
         ''' Per-screen identifier exposed through IFields. It can be changed after construction
         ''' because the property is not ReadOnly.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 5585 Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 5585
 
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property Tabs As TabStrip
         ''' <summary>
         ''' This is the only tab. Its Name must stay "Grid" to match the selection string given to
         ''' the TabStrip.

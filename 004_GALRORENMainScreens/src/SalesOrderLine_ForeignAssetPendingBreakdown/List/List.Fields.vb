@@ -224,22 +224,22 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 			Public Shared Property [GridDropdownButton] As GridColumn		'Create multi-button drop down list
 		End Structure
 
-		Public Property [HeaderPanelTitleLabel] As Label Implements IFields.HeaderPanelTitleLabel
-		Public Property [HeaderPanelSubTitleLabel] As Label Implements IFields.HeaderPanelSubTitleLabel
-		Public Property [HeaderPanelUserInfoLabel] As Label Implements IFields.HeaderPanelUserInfoLabel
+		Public Property [HeaderPanelTitleLabel] As Label
+		Public Property [HeaderPanelSubTitleLabel] As Label
+		Public Property [HeaderPanelUserInfoLabel] As Label
 
-		Public Property [FilterPanelClearButton] As Button Implements IFields.FilterPanelClearButton
-		Public Property [FilterPanelFilterButton] As Button Implements IFields.FilterPanelFilterButton
-		Public Property [FilterPanelExpandedFilterLabel] As Label Implements IFields.FilterPanelExpandedFilterLabel
-		Public Property [FilterPanelCollapsedFilterLabel] As Label Implements IFields.FilterPanelCollapsedFilterLabel
-		Public Property [FilterPanelCollapseButton] As Button Implements IFields.FilterPanelCollapseButton
-		Public Property [FilterPanelExpandButton] As Button Implements IFields.FilterPanelExpandButton
-		Public Property [Filter_ValidationLabel] As Label Implements IFields.Filter_ValidationLabel
+		Public Property [FilterPanelClearButton] As Button
+		Public Property [FilterPanelFilterButton] As Button
+		Public Property [FilterPanelExpandedFilterLabel] As Label
+		Public Property [FilterPanelCollapsedFilterLabel] As Label
+		Public Property [FilterPanelCollapseButton] As Button
+		Public Property [FilterPanelExpandButton] As Button
+		Public Property [Filter_ValidationLabel] As Label
 		''' <summary>
 		''' The initialiser runs before the constructor body, so the screen ID is already set while
 		''' the controls are being created.
 		''' </summary>
-		Public Property [AppScreenID] As Integer? = 5572 Implements IFields.AppScreenID
+		Public Property [AppScreenID] As Integer? = 5572
 
 		Public Property [Tabs] As TabStrip
 		Public Property [GridTab] As Tab

@@ -12,20 +12,20 @@ Public Class Fields
 
 	'Main
 	Private ReadOnly _cfg As Configuration
-	Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-	Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-	Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-	Public Property AppScreenID As Integer? = 5571 Implements IFields.AppScreenID
+	Public Property HeaderPanelTitleLabel As Label
+	Public Property HeaderPanelSubTitleLabel As Label
+	Public Property HeaderPanelUserInfoLabel As Label
+	Public Property AppScreenID As Integer? = 5571
 
 	'Layout
-	Public Property Tabs As TabStrip Implements IFields.Tabs
-	Public Property GridTab As Tab Implements IFields.GridTab
+	Public Property Tabs As TabStrip
+	Public Property GridTab As Tab
 
 	'Buttons
 	Public Property ForeignAssetConsignmentClientEmailer_AllClientsButton As Button
 
 	'Grid
-	Public Property Grid As Grid Implements IFields.Grid
+	Public Property Grid As Grid
 
 	Public Sub New(configuration As Configuration)
 		_cfg = configuration

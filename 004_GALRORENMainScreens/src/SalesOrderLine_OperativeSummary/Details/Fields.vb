@@ -34,26 +34,26 @@ Namespace SalesOrderLine_OperativeSummary.Details
 		''' </summary>
 		Private ReadOnly _cfg As Configuration
 
-		Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-		Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-		Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+		Public Property HeaderPanelTitleLabel As Label
+		Public Property HeaderPanelSubTitleLabel As Label
+		Public Property HeaderPanelUserInfoLabel As Label
 
 
-		Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-		Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
+		Public Property FilterPanelClearButton As Button
+		Public Property FilterPanelFilterButton As Button
 
-		Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-		Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-		Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-		Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
-		Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+		Public Property FilterPanelExpandedFilterLabel As Label
+		Public Property FilterPanelCollapsedFilterLabel As Label
+		Public Property FilterPanelCollapseButton As Button
+		Public Property FilterPanelExpandButton As Button
+		Public Property Filter_ValidationLabel As Label
 
 
 		''' <summary>
 		''' Initialised inline, so the value is in place before the constructor body runs and is the
 		''' same for every instance.
 		''' </summary>
-		Public Property AppScreenID As Integer? = 4736 Implements IFields.AppScreenID
+		Public Property AppScreenID As Integer? = 4736
 
 		Public Property Tabs As TabStrip
 		Public Property SalesOrderLine_OperativeSummaryTotalTab As Tab

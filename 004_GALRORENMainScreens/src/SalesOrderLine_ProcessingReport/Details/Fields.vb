@@ -20,21 +20,21 @@ Public Class Fields : Implements IFields
     ''' </summary>
     Private ReadOnly _cfg As Configuration
 
-    Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-    Public Property FilterPanelClearButton As Controls.Buttons.Button Implements IFields.FilterPanelClearButton
-    Public Property FilterPanelFilterButton As Controls.Buttons.Button Implements IFields.FilterPanelFilterButton
-    Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
-    Public Property FilterPanelCollapseButton As Controls.Buttons.Button Implements IFields.FilterPanelCollapseButton
-    Public Property FilterPanelExpandButton As Controls.Buttons.Button Implements IFields.FilterPanelExpandButton
-    Public Property Filter_ValidationLabel As Controls.Labels.Label Implements IFields.Filter_ValidationLabel
+    Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
+    Public Property FilterPanelClearButton As Controls.Buttons.Button
+    Public Property FilterPanelFilterButton As Controls.Buttons.Button
+    Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label
+    Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label
+    Public Property FilterPanelCollapseButton As Controls.Buttons.Button
+    Public Property FilterPanelExpandButton As Controls.Buttons.Button
+    Public Property Filter_ValidationLabel As Controls.Labels.Label
     ''' <summary>
     ''' An auto-property initialiser, so the value is in place before the constructor body runs.
     ''' </summary>
-    Public Property AppScreenID As Integer? = 4364 Implements IFields.AppScreenID
-    Public Property Tabs As Layout.Tabs.TabStrip Implements IFields.Tabs
+    Public Property AppScreenID As Integer? = 4364
+    Public Property Tabs As Layout.Tabs.TabStrip
 
     Public Property SalesOrderLine_ProcessingSummaryTab As Layout.Tabs.Tab
     ''' <summary>

@@ -50,7 +50,7 @@ Namespace SalesOrderLine_Quarantine.List
     Private _Grid As Grid
 
 
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel As Label
       Get
         Return _HeaderPanelTitleLabel
       End Get
@@ -59,7 +59,7 @@ Namespace SalesOrderLine_Quarantine.List
       End Set
     End Property
 
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel As Label
       Get
         Return _HeaderPanelSubTitleLabel
       End Get
@@ -68,7 +68,7 @@ Namespace SalesOrderLine_Quarantine.List
       End Set
     End Property
 
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel As Label
       Get
         Return _HeaderPanelUserInfoLabel
       End Get
@@ -77,7 +77,7 @@ Namespace SalesOrderLine_Quarantine.List
       End Set
     End Property
 
-    Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
+    Public Property FilterPanelClearButton As Button
       Get
         Return _FilterPanelClearButton
       End Get
@@ -86,7 +86,7 @@ Namespace SalesOrderLine_Quarantine.List
       End Set
     End Property
 
-    Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
+    Public Property FilterPanelFilterButton As Button
       Get
         Return _FilterPanelFilterButton
       End Get
@@ -95,7 +95,7 @@ Namespace SalesOrderLine_Quarantine.List
       End Set
     End Property
 
-    Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
+    Public Property FilterPanelExpandedFilterLabel As Label
       Get
         Return _FilterPanelExpandedFilterLabel
       End Get
@@ -104,7 +104,7 @@ Namespace SalesOrderLine_Quarantine.List
       End Set
     End Property
 
-    Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
+    Public Property FilterPanelCollapsedFilterLabel As Label
       Get
         Return _FilterPanelCollapsedFilterLabel
       End Get
@@ -113,7 +113,7 @@ Namespace SalesOrderLine_Quarantine.List
       End Set
     End Property
 
-    Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
+    Public Property FilterPanelCollapseButton As Button
       Get
         Return _FilterPanelCollapseButton
       End Get
@@ -122,7 +122,7 @@ Namespace SalesOrderLine_Quarantine.List
       End Set
     End Property
 
-    Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
+    Public Property FilterPanelExpandButton As Button
       Get
         Return _FilterPanelExpandButton
       End Get
@@ -131,7 +131,7 @@ Namespace SalesOrderLine_Quarantine.List
       End Set
     End Property
 
-    Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+    Public Property Filter_ValidationLabel As Label
       Get
         Return _Filter_ValidationLabel
       End Get
@@ -140,7 +140,7 @@ Namespace SalesOrderLine_Quarantine.List
       End Set
     End Property
 
-    Public Property AppScreenID As Integer? Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer?
       Get
         Return _AppScreenID
       End Get

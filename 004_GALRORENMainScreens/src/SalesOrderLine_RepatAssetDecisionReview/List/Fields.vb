@@ -195,19 +195,19 @@ Namespace SalesOrderLine_RepatAssetDecisionReview.List
             Tabs.UseCustomKeyHandlers(_cfg)
         End Sub
 
-        Public Property HeaderPanelTitleLabel As Label Implements Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements Interfaces.IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements Interfaces.IFields.HeaderPanelUserInfoLabel
-        Public Property FilterPanelClearButton As Button Implements Interfaces.IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Button Implements Interfaces.IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As Label Implements Interfaces.IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Label Implements Interfaces.IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Button Implements Interfaces.IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Button Implements Interfaces.IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As Label Implements Interfaces.IFields.Filter_ValidationLabel
-        Public Property AppScreenID As Integer? = 5595 Implements Interfaces.IFields.AppScreenID
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
+        Public Property FilterPanelClearButton As Button
+        Public Property FilterPanelFilterButton As Button
+        Public Property FilterPanelExpandedFilterLabel As Label
+        Public Property FilterPanelCollapsedFilterLabel As Label
+        Public Property FilterPanelCollapseButton As Button
+        Public Property FilterPanelExpandButton As Button
+        Public Property Filter_ValidationLabel As Label
+        Public Property AppScreenID As Integer? = 5595
 
-        Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip Implements Interfaces.IFields.Tabs
+        Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip
         Public Property GridTab As RalnoRo.WinForms.Layout.Tabs.Tab
         Public Property ExportRepatAssedDecisionReviewButton As Button
 

@@ -46,57 +46,57 @@ Public Class Fields
 #End Region
 
 #Region "Filters"
-    Public Property FilterPanelClearButton As Button Implements IFields.FilterPanel_ClearButton
-    Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanel_FilterButton
-    Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanel_ExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanel_CollapsedFilterLabel
-    Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanel_CollapseButton
-    Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanel_ExpandButton
-    Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+    Public Property FilterPanelClearButton As Button
+    Public Property FilterPanelFilterButton As Button
+    Public Property FilterPanelExpandedFilterLabel As Label
+    Public Property FilterPanelCollapsedFilterLabel As Label
+    Public Property FilterPanelCollapseButton As Button
+    Public Property FilterPanelExpandButton As Button
+    Public Property Filter_ValidationLabel As Label
 #End Region
 
 
     ''' <summary>
     ''' Each Fields instance starts with this fixed screen ID unless it is set afterwards.
     ''' </summary>
-    Public Property AppScreenID As Integer? = 5592 Implements IFields.AppScreenID
-    Public Property Tabs As TabStrip Implements IFields.Tabs
-    Public Property GridTab As Tab Implements IFields.GridTab
-    Public Property ExportReportButton As Button Implements IFields.ExportReportButton
+    Public Property AppScreenID As Integer? = 5592
+    Public Property Tabs As TabStrip
+    Public Property GridTab As Tab
+    Public Property ExportReportButton As Button
 
-    Public Property CompositeOwnerClientIDFilterComboBox As ComboBox Implements IFields.CompositeOwnerClientIDFilterComboBox
-    Public Property CompositeOwnerClientIDFilterComboBox_Label As Label Implements IFields.CompositeOwnerClientIDFilterComboBox_Label
-    Public Property RepatAssetStatusIDFilterComboBox As ComboBox Implements IFields.RepatAssetStatusIDFilterComboBox
-    Public Property RepatAssetStatusIDFilterComboBox_Label As Label Implements IFields.RepatAssetStatusIDFilterComboBox_Label
-    Public Property ReturnReasonIDFilterComboBox As ComboBox Implements IFields.ReturnReasonIDFilterComboBox
-    Public Property ReturnReasonIDFilterComboBox_Label As Label Implements IFields.ReturnReasonIDFilterComboBox_Label
-    Public Property AssetTypeIDFilterComboBox As ComboBox Implements IFields.AssetTypeIDFilterComboBox
-    Public Property AssetTypeIDFilterComboBox_Label As Label Implements IFields.AssetTypeIDFilterComboBox_Label
-    Public Property ModelGroupIDFilterComboBox As ComboBox Implements IFields.ModelGroupIDFilterComboBox
-    Public Property ModelGroupIDFilterComboBox_Label As Label Implements IFields.ModelGroupIDFilterComboBox_Label
-    Public Property AssetSerialNoFilterTextBox As NonMaskedTextBox Implements IFields.AssetSerialNoFilterTextBox
-    Public Property AssetSerialNoFilterTextBox_Label As Label Implements IFields.AssetSerialNoFilterTextBox_Label
-    Public Property LocationIDFilterComboBox As ComboBox Implements IFields.LocationIDFilterComboBox
-    Public Property LocationIDFilterComboBox_Label As Label Implements IFields.LocationIDFilterComboBox_Label
-    Public Property ConsignmentClientIDFilterComboBox As ComboBox Implements IFields.ConsignmentClientIDFilterComboBox
-    Public Property ConsignmentClientIDFilterComboBox_Label As Label Implements IFields.ConsignmentClientIDFilterComboBox_Label
-    Public Property SalesOrderIDFilterSelector As NonMaskedTextBox Implements IFields.SalesOrderIDFilterSelector
+    Public Property CompositeOwnerClientIDFilterComboBox As ComboBox
+    Public Property CompositeOwnerClientIDFilterComboBox_Label As Label
+    Public Property RepatAssetStatusIDFilterComboBox As ComboBox
+    Public Property RepatAssetStatusIDFilterComboBox_Label As Label
+    Public Property ReturnReasonIDFilterComboBox As ComboBox
+    Public Property ReturnReasonIDFilterComboBox_Label As Label
+    Public Property AssetTypeIDFilterComboBox As ComboBox
+    Public Property AssetTypeIDFilterComboBox_Label As Label
+    Public Property ModelGroupIDFilterComboBox As ComboBox
+    Public Property ModelGroupIDFilterComboBox_Label As Label
+    Public Property AssetSerialNoFilterTextBox As NonMaskedTextBox
+    Public Property AssetSerialNoFilterTextBox_Label As Label
+    Public Property LocationIDFilterComboBox As ComboBox
+    Public Property LocationIDFilterComboBox_Label As Label
+    Public Property ConsignmentClientIDFilterComboBox As ComboBox
+    Public Property ConsignmentClientIDFilterComboBox_Label As Label
+    Public Property SalesOrderIDFilterSelector As NonMaskedTextBox
     ''' <summary>
     ''' This has no initializer, so it is Nothing until something sets it. It is held apart from the
     ''' selector text box, which carries only text.
     ''' </summary>
-    Public Property SalesOrderID As Integer? Implements IFields.SalesOrderID
+    Public Property SalesOrderID As Integer?
     ''' <summary>
     ''' This is the only filter member without an Implements clause. It cannot be reached through
     ''' IFields, only through Fields itself.
     ''' </summary>
     Public Property SalesOrderIDFilterSelector_Button As Button
-    Public Property SalesOrderIDFilterSelector_Label As Label Implements IFields.SalesOrderIDFilterSelector_Label
-    Public Property DestructionApprovedFromDateFilterDatePicker As DatePicker Implements IFields.DestructionApprovedFromDateFilterDatePicker
-    Public Property DestructionApprovedFromDateFilterDatePicker_Label As Label Implements IFields.DestructionApprovedFromDateFilterDatePicker_Label
-    Public Property DestructionApprovedToDateFilterDatePicker As DatePicker Implements IFields.DestructionApprovedToDateFilterDatePicker
-    Public Property DestructionApprovedToDateFilterDatePicker_Label As Label Implements IFields.DestructionApprovedToDateFilterDatePicker_Label
-    Public Property Grid As Grid Implements IFields.Grid
+    Public Property SalesOrderIDFilterSelector_Label As Label
+    Public Property DestructionApprovedFromDateFilterDatePicker As DatePicker
+    Public Property DestructionApprovedFromDateFilterDatePicker_Label As Label
+    Public Property DestructionApprovedToDateFilterDatePicker As DatePicker
+    Public Property DestructionApprovedToDateFilterDatePicker_Label As Label
+    Public Property Grid As Grid
 
 #End Region
 

@@ -24,15 +24,15 @@ Namespace SalesOrderLine_RepatSummary.List
 		''' </summary>
 		Private ReadOnly _cfg As Configuration
 
-		Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+		Public Property HeaderPanelTitleLabel As Label
 
-		Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+		Public Property HeaderPanelSubTitleLabel As Label
 
-		Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+		Public Property HeaderPanelUserInfoLabel As Label
 
-		Public Property AppScreenID As Integer? = 5590 Implements IFields.AppScreenID
+		Public Property AppScreenID As Integer? = 5590
 
-		Public Property Tabs As TabStrip Implements IFields.Tabs
+		Public Property Tabs As TabStrip
 
 		Public Property GridTab As Tab
 

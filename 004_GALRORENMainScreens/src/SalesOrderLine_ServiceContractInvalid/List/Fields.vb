@@ -44,33 +44,33 @@ Namespace SalesOrderLine_ServiceContractInvalid.List
         Private ReadOnly _cfg As Configuration
 
         'App settings
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
 
-        Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+        Public Property FilterPanelClearButton As Button
+        Public Property FilterPanelFilterButton As Button
+        Public Property FilterPanelExpandedFilterLabel As Label
+        Public Property FilterPanelCollapsedFilterLabel As Label
+        Public Property FilterPanelCollapseButton As Button
+        Public Property FilterPanelExpandButton As Button
+        Public Property Filter_ValidationLabel As Label
 
         'Audit App (should really use the global settings)
-        Public Property AppScreenID As Integer? = 5569 Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 5569
 
-        Public Property Tabs As TabStrip Implements IFields.Tabs
-        Public Property GridTab As Tab Implements IFields.GridTab
+        Public Property Tabs As TabStrip
+        Public Property GridTab As Tab
 
         ''' <summary>
         ''' Unlike the other members, this one does not implement IFields. Code holding only the
         ''' interface cannot reach this button and needs the Fields type.
         ''' </summary>
         Public Property CalcSuggestedServiceContractButton As Button
-        Public Property ConsignmentClientIDFilterComboBox As ComboBox Implements IFields.ConsignmentClientIDFilterComboBox
-        Public Property ConsignmentClientIDFilterComboBox_Label As Label Implements IFields.ConsignmentClientIDFilterComboBox_Label
+        Public Property ConsignmentClientIDFilterComboBox As ComboBox
+        Public Property ConsignmentClientIDFilterComboBox_Label As Label
 
-        Public Property Grid As Grid Implements IFields.Grid
+        Public Property Grid As Grid
 
         Public Sub New(ByVal configuration As Configuration)
             _cfg = configuration

@@ -251,26 +251,26 @@ Namespace SalesOrderLine_ServiceContractReq.Details
         ''' This is set once in the constructor and used for the tab strip's key handlers.
         ''' </summary>
         Private ReadOnly _cfg As Configuration
-        Public Property HeaderPanelTitleLabel As Label Implements Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements Interfaces.IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements Interfaces.IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
 
-        Public Property FilterPanelClearButton As Button Implements Interfaces.IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Button Implements Interfaces.IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As Label Implements Interfaces.IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Label Implements Interfaces.IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Button Implements Interfaces.IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Button Implements Interfaces.IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As Label Implements Interfaces.IFields.Filter_ValidationLabel
+        Public Property FilterPanelClearButton As Button
+        Public Property FilterPanelFilterButton As Button
+        Public Property FilterPanelExpandedFilterLabel As Label
+        Public Property FilterPanelCollapsedFilterLabel As Label
+        Public Property FilterPanelCollapseButton As Button
+        Public Property FilterPanelExpandButton As Button
+        Public Property Filter_ValidationLabel As Label
 
-        Public Property AppScreenID As Integer? = 5432 Implements Interfaces.IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 5432
 
-        Public Property Tabs As TabStrip Implements Interfaces.IFields.Tabs
-        Public Property GridTab As Tab Implements Interfaces.IFields.GridTab
-        Public Property GridSaveButton As Button Implements Interfaces.IFields.GridSaveButton
-        Public Property GridCancelButton As Button Implements Interfaces.IFields.GridCancelButton
+        Public Property Tabs As TabStrip
+        Public Property GridTab As Tab
+        Public Property GridSaveButton As Button
+        Public Property GridCancelButton As Button
 
-        Public Property Grid_ServiceContractAssignButton As Button Implements Interfaces.IFields.Grid_ServiceContractAssignButton
+        Public Property Grid_ServiceContractAssignButton As Button
 
 
         ''' <summary>
@@ -324,7 +324,7 @@ Namespace SalesOrderLine_ServiceContractReq.Details
 
         Public Property ServiceContractIDComboBox_Label As Label
         Public Property ServiceContractIDComboBox As RalnoRo.WinForms.Controls.ComboBoxes.ComboBox
-        Public Property Grid As Grid Implements Interfaces.IFields.Grid
+        Public Property Grid As Grid
 
 #End Region
 

@@ -27,18 +27,18 @@ Public Class Fields
 	' Screen Name: SalesOrderLine_ServiceContractTransfer.Details
 
 	' Implement IFields
-	Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-	Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-	Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-	Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-	Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-	Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-	Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-	Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-	Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
-	Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
-	Public Property AppScreenID As Integer? = 4511 Implements IFields.AppScreenID
-	Public Property Tabs As TabStrip Implements IFields.Tabs
+	Public Property HeaderPanelTitleLabel As Label
+	Public Property HeaderPanelSubTitleLabel As Label
+	Public Property HeaderPanelUserInfoLabel As Label
+	Public Property FilterPanelClearButton As Button
+	Public Property FilterPanelFilterButton As Button
+	Public Property FilterPanelExpandedFilterLabel As Label
+	Public Property FilterPanelCollapsedFilterLabel As Label
+	Public Property FilterPanelCollapseButton As Button
+	Public Property FilterPanelExpandButton As Button
+	Public Property Filter_ValidationLabel As Label
+	Public Property AppScreenID As Integer? = 4511
+	Public Property Tabs As TabStrip
 	Public Property MainTab As Tab
 	Public Property MainSaveButton As Button
 	Public Property MainCancelButton As Button

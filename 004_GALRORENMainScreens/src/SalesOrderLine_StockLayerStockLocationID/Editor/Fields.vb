@@ -19,16 +19,16 @@ Namespace SalesOrderLine_StockLayerStockLocationID.Editor
         Implements IFields
 
 #Region "IField Properties"
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
         ''' <summary>
         ''' This is the only IFields property given an initial value. Its Int32? type would allow
         ''' Nothing, but it starts with a fixed screen number.
         ''' </summary>
-        Public Property AppScreenID As Int32? = 5485 Implements IFields.AppScreenID
-        Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-        Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+        Public Property AppScreenID As Int32? = 5485
+        Public Property MainSaveButton As Button
+        Public Property MainCancelButton As Button
         ''' <summary>
         ''' This button sits in the IFields region but is not an interface member, so it can only be
         ''' reached through the Fields type.

@@ -177,55 +177,55 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
 
 #Region " Panel Header Fields "
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
 #End Region
 
 #Region " Filter Panel Fields "
-        Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-        Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-        Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-        Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-        Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-        Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
-        Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+        Public Property FilterPanelClearButton As Button
+        Public Property FilterPanelFilterButton As Button
+        Public Property FilterPanelExpandedFilterLabel As Label
+        Public Property FilterPanelCollapsedFilterLabel As Label
+        Public Property FilterPanelCollapseButton As Button
+        Public Property FilterPanelExpandButton As Button
+        Public Property Filter_ValidationLabel As Label
 
 #End Region
 
 #Region " Tabs "
 
-        Public Property Tabs As TabStrip Implements IFields.Tabs
-        Public Property MainTab As Tab Implements IFields.MainTab
+        Public Property Tabs As TabStrip
+        Public Property MainTab As Tab
 
 #End Region
 
 #Region " Filters "
 
-        Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-        Public Property MainCancelButton As Button Implements IFields.MainCancelButton
-        Public Property Main_SelectAllButton As Button Implements IFields.Main_SelectAllButton
+        Public Property MainSaveButton As Button
+        Public Property MainCancelButton As Button
+        Public Property Main_SelectAllButton As Button
 
-        Public Property OwnerClientIDFilterComboBox As ComboBox Implements IFields.OwnerClientIDFilterComboBox
-        Public Property OwnerClientIDFilterComboBox_Label As Label Implements IFields.OwnerClientIDFilterComboBox_Label
+        Public Property OwnerClientIDFilterComboBox As ComboBox
+        Public Property OwnerClientIDFilterComboBox_Label As Label
 
-        Public Property AssetTypeIDFilterComboBox As ComboBox Implements IFields.AssetTypeIDFilterComboBox
-        Public Property AssetTypeIDFilterComboBox_Label As Label Implements IFields.AssetTypeIDFilterComboBox_Label
+        Public Property AssetTypeIDFilterComboBox As ComboBox
+        Public Property AssetTypeIDFilterComboBox_Label As Label
 
-        Public Property AssetModelIDFilterComboBox As ComboBox Implements IFields.AssetModelIDFilterComboBox
-        Public Property AssetModelIDFilterComboBox_Label As Label Implements IFields.AssetModelIDFilterComboBox_Label
+        Public Property AssetModelIDFilterComboBox As ComboBox
+        Public Property AssetModelIDFilterComboBox_Label As Label
 
-        Public Property RepatAssetActionTextIDFilterComboBox As ComboBox Implements IFields.RepatAssetActionTextIDFilterComboBox
-        Public Property RepatAssetActionTextIDFilterComboBox_Label As Label Implements IFields.RepatAssetActionTextIDFilterComboBox_Label
+        Public Property RepatAssetActionTextIDFilterComboBox As ComboBox
+        Public Property RepatAssetActionTextIDFilterComboBox_Label As Label
 
-        Public Property NewOwnerClientIDComboBox_Label As Label Implements IFields.NewOwnerClientIDComboBox_Label
-        Public Property NewOwnerClientIDComboBox As ComboBox Implements IFields.NewOwnerClientIDComboBox
+        Public Property NewOwnerClientIDComboBox_Label As Label
+        Public Property NewOwnerClientIDComboBox As ComboBox
 
 #End Region
 
 #Region " Grid "
 
-        Public Property Grid As Grid Implements IFields.Grid
+        Public Property Grid As Grid
 
         ''' <summary>
         ''' Every column lives only in Shared properties, so there is one set per process, not one

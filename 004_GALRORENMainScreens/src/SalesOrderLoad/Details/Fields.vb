@@ -26,9 +26,9 @@ Namespace SalesOrderLoad.Details
 
         Private ReadOnly _cfg As Configuration
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
 
         ''' <summary>
         ''' This property is not part of IFields, so code that sees the screen only through that
@@ -36,60 +36,60 @@ Namespace SalesOrderLoad.Details
         ''' </summary>
         Public Property AppScreenID As Integer? = 5608
 
-        Public Property Tabs As TabStrip Implements IFields.Tabs
-        Public Property MainTab As Tab Implements IFields.MainTab
-        Public Property SalesOrderTab As Tab Implements IFields.SalesOrderTab
+        Public Property Tabs As TabStrip
+        Public Property MainTab As Tab
+        Public Property SalesOrderTab As Tab
 
-        Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-        Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+        Public Property MainSaveButton As Button
+        Public Property MainCancelButton As Button
 
-        Public Property CancelSalesOrderLoadButton As Button Implements IFields.CancelSalesOrderLoadButton
-        Public Property SalesOrder_AddSalesOrderButton As Button Implements IFields.SalesOrder_AddSalesOrderButton
+        Public Property CancelSalesOrderLoadButton As Button
+        Public Property SalesOrder_AddSalesOrderButton As Button
 
         ''' <summary>
         ''' These four flags are nullable and start as Nothing, which is distinct from False. Code
         ''' reading them must handle the unset state as well as True and False.
         ''' </summary>
-        Public Property IsCancelled As Boolean? = Nothing Implements IFields.IsCancelled
-        Public Property IsComplete As Boolean? = Nothing Implements IFields.IsComplete
-        Public Property IsDelivered As Boolean? = Nothing Implements IFields.IsDelivered
-        Public Property IsDeliveredPartial As Boolean? = Nothing Implements IFields.IsDeliveredPartial
+        Public Property IsCancelled As Boolean? = Nothing
+        Public Property IsComplete As Boolean? = Nothing
+        Public Property IsDelivered As Boolean? = Nothing
+        Public Property IsDeliveredPartial As Boolean? = Nothing
 
-        Public Property LoadFullName As String = Nothing Implements IFields.LoadFullName
-        Public Property SalesOrderLoadID As Integer? = Nothing Implements IFields.SalesOrderLoadID
+        Public Property LoadFullName As String = Nothing
+        Public Property SalesOrderLoadID As Integer? = Nothing
         ''' <summary>
         ''' Like AppScreenID, this property is not exposed through IFields.
         ''' </summary>
         Public Property TrafficLightID As Integer? = Nothing
 
-        Public Property AddedTextTextBox_Label As Label Implements IFields.AddedTextTextBox_Label
-        Public Property AddedTextTextBox As NonMaskedTextBox Implements IFields.AddedTextTextBox
-        Public Property CancelledTextTextBox_Label As Label Implements IFields.CancelledTextTextBox_Label
-        Public Property CancelledTextTextBox As NonMaskedTextBox Implements IFields.CancelledTextTextBox
-        Public Property DriverNameTextBox_Label As Label Implements IFields.DriverNameTextBox_Label
-        Public Property DriverNameTextBox As NonMaskedTextBox Implements IFields.DriverNameTextBox
-        Public Property HaulierBookingRefTextBox_Label As Label Implements IFields.HaulierBookingRefTextBox_Label
-        Public Property HaulierBookingRefTextBox As NonMaskedTextBox Implements IFields.HaulierBookingRefTextBox
-        Public Property LoadNoTextTextBox_Label As Label Implements IFields.LoadNoTextTextBox_Label
-        Public Property LoadNoTextTextBox As NonMaskedTextBox Implements IFields.LoadNoTextTextBox
-        Public Property LoadTypeIDComboBox_Label As Label Implements IFields.LoadTypeIDComboBox_Label
-        Public Property LoadTypeIDComboBox As ComboBox Implements IFields.LoadTypeIDComboBox
-        Public Property NotesTextBox_Label As Label Implements IFields.NotesTextBox_Label
-        Public Property NotesTextBox As NonMaskedTextBox Implements IFields.NotesTextBox
-        Public Property OriginatorClientNameTextTextBox_Label As Label Implements IFields.OriginatorClientNameTextTextBox_Label
-        Public Property OriginatorClientNameTextTextBox As NonMaskedTextBox Implements IFields.OriginatorClientNameTextTextBox
-        Public Property SalesOrderLoadStatusNameTextBox_Label As Label Implements IFields.SalesOrderLoadStatusNameTextBox_Label
-        Public Property SalesOrderLoadStatusNameTextBox As NonMaskedTextBox Implements IFields.SalesOrderLoadStatusNameTextBox
-        Public Property ScheduledCollectionDateDatePicker_Label As Label Implements IFields.ScheduledCollectionDateDatePicker_Label
-        Public Property ScheduledCollectionDateDatePicker As DatePicker Implements IFields.ScheduledCollectionDateDatePicker
-        Public Property ScheduledDeliveryDateDatePicker_Label As Label Implements IFields.ScheduledDeliveryDateDatePicker_Label
-        Public Property ScheduledDeliveryDateDatePicker As DatePicker Implements IFields.ScheduledDeliveryDateDatePicker
-        Public Property VehicleRegTextBox_Label As Label Implements IFields.VehicleRegTextBox_Label
-        Public Property VehicleRegTextBox As NonMaskedTextBox Implements IFields.VehicleRegTextBox
-        Public Property HaulierIDComboBox_Label As Label Implements IFields.HaulierIDComboBox_Label
-        Public Property HaulierIDComboBox As ComboBox Implements IFields.HaulierIDComboBox
+        Public Property AddedTextTextBox_Label As Label
+        Public Property AddedTextTextBox As NonMaskedTextBox
+        Public Property CancelledTextTextBox_Label As Label
+        Public Property CancelledTextTextBox As NonMaskedTextBox
+        Public Property DriverNameTextBox_Label As Label
+        Public Property DriverNameTextBox As NonMaskedTextBox
+        Public Property HaulierBookingRefTextBox_Label As Label
+        Public Property HaulierBookingRefTextBox As NonMaskedTextBox
+        Public Property LoadNoTextTextBox_Label As Label
+        Public Property LoadNoTextTextBox As NonMaskedTextBox
+        Public Property LoadTypeIDComboBox_Label As Label
+        Public Property LoadTypeIDComboBox As ComboBox
+        Public Property NotesTextBox_Label As Label
+        Public Property NotesTextBox As NonMaskedTextBox
+        Public Property OriginatorClientNameTextTextBox_Label As Label
+        Public Property OriginatorClientNameTextTextBox As NonMaskedTextBox
+        Public Property SalesOrderLoadStatusNameTextBox_Label As Label
+        Public Property SalesOrderLoadStatusNameTextBox As NonMaskedTextBox
+        Public Property ScheduledCollectionDateDatePicker_Label As Label
+        Public Property ScheduledCollectionDateDatePicker As DatePicker
+        Public Property ScheduledDeliveryDateDatePicker_Label As Label
+        Public Property ScheduledDeliveryDateDatePicker As DatePicker
+        Public Property VehicleRegTextBox_Label As Label
+        Public Property VehicleRegTextBox As NonMaskedTextBox
+        Public Property HaulierIDComboBox_Label As Label
+        Public Property HaulierIDComboBox As ComboBox
 
-        Public Property SalesOrderGrid As Grid Implements IFields.SalesOrderGrid
+        Public Property SalesOrderGrid As Grid
         ''' <summary>
         ''' Every member is Shared, so the columns belong to the structure type rather than to a
         ''' Fields instance. Constructing a second Fields reassigns all of them, and that affects

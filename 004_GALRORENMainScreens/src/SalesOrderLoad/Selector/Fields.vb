@@ -22,10 +22,10 @@ Public Class Fields
     ' ###############################################################################################################
 
     'Title
-    Public Property HeaderPanelTitleLabel() As Label Implements IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel() As Label
 
     'SubTitle
-    Public Property HeaderPanelSubTitleLabel() As Label Implements IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel() As Label
 
     ' ###############################################################################################################
 #End Region
@@ -33,16 +33,16 @@ Public Class Fields
 #Region "Main Fields"
     ' ###############################################################################################################
 
-    Public Property MainClearButton() As Button Implements IFields.MainClearButton
-    Public Property MainCancelButton() As Button Implements IFields.MainCancelButton
+    Public Property MainClearButton() As Button
+    Public Property MainCancelButton() As Button
 
     ''' <summary>
     ''' This class never sets it, so it reads False until something outside changes it.
     ''' </summary>
-    Public Property HasFiltersChanged() As Boolean Implements IFields.HasFiltersChanged
+    Public Property HasFiltersChanged() As Boolean
 
-    Public Property SearchTextBox_Label() As Label Implements IFields.SearchTextBox_Label
-    Public Property SearchTextBox() As NonMaskedTextBox Implements IFields.SearchTextBox
+    Public Property SearchTextBox_Label() As Label
+    Public Property SearchTextBox() As NonMaskedTextBox
 
     ''' <summary>
     ''' LoadNo and SalesOrderLoadID are outside IFields, and this class never assigns them. They
@@ -53,7 +53,7 @@ Public Class Fields
     ''' <summary>
     ''' Like HasFiltersChanged, this holds its default False until set from outside.
     ''' </summary>
-    Public Property Main_IsActiveFilter() As Boolean Implements IFields.Main_IsActiveFilter
+    Public Property Main_IsActiveFilter() As Boolean
 
     ' ###############################################################################################################
 #End Region
@@ -61,8 +61,8 @@ Public Class Fields
 #Region "Grid Fields"
     ' ###############################################################################################################
 
-    Public Property Grid() As Grid Implements IFields.Grid
-    Public Property Grid_Label() As Label Implements IFields.Grid_Label
+    Public Property Grid() As Grid
+    Public Property Grid_Label() As Label
 
     ' ###############################################################################################################
 #End Region

@@ -24,38 +24,38 @@ Public Class Fields
 
     Private ReadOnly _cfg As Configuration
 
-    Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelUserInfoLabel
-    Public Property AppScreenID As System.Nullable(Of System.Int32) Implements Interfaces.IFields.AppScreenID
-    Public Property MainSaveButton As Controls.Buttons.Button Implements Interfaces.IFields.MainSaveButton
-    Public Property MainCancelButton As Controls.Buttons.Button Implements Interfaces.IFields.MainCancelButton
-    Public Property CollectionAddressID As System.Nullable(Of System.Int32) Implements Interfaces.IFields.CollectionAddressID
-    Public Property ConsignmentClientID As System.Nullable(Of System.Int32) Implements Interfaces.IFields.ConsignmentClientID
-    Public Property ExpectedPalletCount As System.Nullable(Of System.Int32) Implements Interfaces.IFields.ExpectedPalletCount
-    Public Property IsChargeable As System.Nullable(Of System.Boolean) Implements Interfaces.IFields.IsChargeable
-    Public Property IsNonConforming As System.Nullable(Of System.Boolean) Implements Interfaces.IFields.IsNonConforming
-    Public Property LocationID As System.Nullable(Of System.Int32) Implements Interfaces.IFields.LocationID
-    Public Property NonConformanceNotes As System.String Implements Interfaces.IFields.NonConformanceNotes
-    Public Property OrderNotes As System.String Implements Interfaces.IFields.OrderNotes
-    Public Property OriginatorClientID As System.Nullable(Of System.Int32) Implements Interfaces.IFields.OriginatorClientID
-    Public Property RepatriatedFromClientID As System.Nullable(Of System.Int32) Implements Interfaces.IFields.RepatriatedFromClientID
-    Public Property SalesOrderID As System.Nullable(Of System.Int32) Implements Interfaces.IFields.SalesOrderID
-    Public Property SalesOrderLoadID As System.Nullable(Of System.Int32) Implements Interfaces.IFields.SalesOrderLoadID
-    Public Property SalesOrderTypeID As System.Nullable(Of System.Int32) Implements Interfaces.IFields.SalesOrderTypeID
-    Public Property TransportCost As System.Nullable(Of System.Decimal) Implements Interfaces.IFields.TransportCost
-    Public Property IsIncoming As System.Nullable(Of System.Boolean) Implements Interfaces.IFields.IsIncoming
-    Public Property IsInvoiceGroup As System.Nullable(Of System.Boolean) Implements Interfaces.IFields.IsInvoiceGroup
-    Public Property IsRepatriationTransfer As System.Nullable(Of System.Boolean) Implements Interfaces.IFields.IsRepatriationTransfer
-    Public Property SalesOrderTypeName As System.String Implements Interfaces.IFields.SalesOrderTypeName
-    Public Property ClientInvoiceGroupTypeIDComboBox_Label As Controls.Labels.Label Implements Interfaces.IFields.ClientInvoiceGroupTypeIDComboBox_Label
-    Public Property ClientInvoiceGroupTypeIDComboBox As Controls.ComboBoxes.ComboBox Implements Interfaces.IFields.ClientInvoiceGroupTypeIDComboBox
-    Public Property InvalidAssetCountTextBox_Label As Controls.Labels.Label Implements Interfaces.IFields.InvalidAssetCountTextBox_Label
-    Public Property InvalidAssetCountTextBox As Controls.TextBoxes.MaskedNumericTextBox(Of Integer) Implements Interfaces.IFields.InvalidAssetCountTextBox
-    Public Property ClientInvoiceGroupIDComboBox_Label As Controls.Labels.Label Implements Interfaces.IFields.ClientInvoiceGroupIDComboBox_Label
-    Public Property ClientInvoiceGroupIDComboBox As Controls.ComboBoxes.ComboBox Implements Interfaces.IFields.ClientInvoiceGroupIDComboBox
-    Public Property ConsignmentClientNameTextBox_Label As Controls.Labels.Label Implements Interfaces.IFields.ConsignmentClientNameTextBox_Label
-    Public Property ConsignmentClientNameTextBox As Controls.TextBoxes.NonMaskedTextBox Implements Interfaces.IFields.ConsignmentClientNameTextBox
+    Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
+    Public Property AppScreenID As System.Nullable(Of System.Int32)
+    Public Property MainSaveButton As Controls.Buttons.Button
+    Public Property MainCancelButton As Controls.Buttons.Button
+    Public Property CollectionAddressID As System.Nullable(Of System.Int32)
+    Public Property ConsignmentClientID As System.Nullable(Of System.Int32)
+    Public Property ExpectedPalletCount As System.Nullable(Of System.Int32)
+    Public Property IsChargeable As System.Nullable(Of System.Boolean)
+    Public Property IsNonConforming As System.Nullable(Of System.Boolean)
+    Public Property LocationID As System.Nullable(Of System.Int32)
+    Public Property NonConformanceNotes As System.String
+    Public Property OrderNotes As System.String
+    Public Property OriginatorClientID As System.Nullable(Of System.Int32)
+    Public Property RepatriatedFromClientID As System.Nullable(Of System.Int32)
+    Public Property SalesOrderID As System.Nullable(Of System.Int32)
+    Public Property SalesOrderLoadID As System.Nullable(Of System.Int32)
+    Public Property SalesOrderTypeID As System.Nullable(Of System.Int32)
+    Public Property TransportCost As System.Nullable(Of System.Decimal)
+    Public Property IsIncoming As System.Nullable(Of System.Boolean)
+    Public Property IsInvoiceGroup As System.Nullable(Of System.Boolean)
+    Public Property IsRepatriationTransfer As System.Nullable(Of System.Boolean)
+    Public Property SalesOrderTypeName As System.String
+    Public Property ClientInvoiceGroupTypeIDComboBox_Label As Controls.Labels.Label
+    Public Property ClientInvoiceGroupTypeIDComboBox As Controls.ComboBoxes.ComboBox
+    Public Property InvalidAssetCountTextBox_Label As Controls.Labels.Label
+    Public Property InvalidAssetCountTextBox As Controls.TextBoxes.MaskedNumericTextBox(Of Integer)
+    Public Property ClientInvoiceGroupIDComboBox_Label As Controls.Labels.Label
+    Public Property ClientInvoiceGroupIDComboBox As Controls.ComboBoxes.ComboBox
+    Public Property ConsignmentClientNameTextBox_Label As Controls.Labels.Label
+    Public Property ConsignmentClientNameTextBox As Controls.TextBoxes.NonMaskedTextBox
 
     Sub New(ByVal configuration As Configuration)
 

@@ -9,12 +9,12 @@ Namespace SalesOrder_Delivery.Editor
     Private ReadOnly _cfg As Configuration
 
     'Mandatory - Base controls
-    Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-    Public Property AppScreenID As Integer? = 4074 Implements IFields.AppScreenID
-    Public Property MainSaveButton As Buttons.Button Implements IFields.MainSaveButton
-    Public Property MainCancelButton As Buttons.Button Implements IFields.MainCancelButton
+    Public Property HeaderPanelTitleLabel As Labels.Label
+    Public Property HeaderPanelSubTitleLabel As Labels.Label
+    Public Property HeaderPanelUserInfoLabel As Labels.Label
+    Public Property AppScreenID As Integer? = 4074
+    Public Property MainSaveButton As Buttons.Button
+    Public Property MainCancelButton As Buttons.Button
 
 
     Public Property SalesOrderFullName As String = Nothing

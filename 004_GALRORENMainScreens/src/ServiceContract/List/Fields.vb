@@ -33,25 +33,25 @@ Namespace ServiceContract.List
         Private ReadOnly _cfg As Configuration
 
 #Region "Screen Level Controls"
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+        Public Property HeaderPanelTitleLabel As Label
 
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelSubTitleLabel As Label
 
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelUserInfoLabel As Label
 
-        Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
+        Public Property FilterPanelClearButton As Button
 
-        Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
+        Public Property FilterPanelFilterButton As Button
 
-        Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
+        Public Property FilterPanelExpandedFilterLabel As Label
 
-        Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
+        Public Property FilterPanelCollapsedFilterLabel As Label
 
-        Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
+        Public Property FilterPanelCollapseButton As Button
 
-        Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
+        Public Property FilterPanelExpandButton As Button
 
-        Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+        Public Property Filter_ValidationLabel As Label
 
 #End Region
 
@@ -63,7 +63,7 @@ Namespace ServiceContract.List
         ''' </summary>
         Public Property AppScreenID As Integer? = 4041
 
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property Tabs As TabStrip
 
         Public Property GridTab As Tab
 

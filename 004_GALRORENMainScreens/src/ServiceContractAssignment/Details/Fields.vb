@@ -46,7 +46,7 @@ Namespace ServiceContractAssignment.Details
     Public Property FilterPanelExpandButton As Button
     Public Property Filter_ValidationLabel As Label
 
-    Public Property AppScreenID As Integer? Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer?
 
 #End Region ' Universal Fields '
 

@@ -21,11 +21,11 @@ Public Class Fields
 
 #Region " IFields Interface "
 
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Label
+    Public Property HeaderPanelSubTitleLabel As Label
+    Public Property HeaderPanelUserInfoLabel As Label
 
-    Public Property AppScreenID As Integer? = 5433 Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 5433
     Public Property Tabs As TabStrip
     Public Property ServiceContractItem_ValidImportTab As Tab
     Public Property ServiceContractItem_InvalidImportTab As Tab

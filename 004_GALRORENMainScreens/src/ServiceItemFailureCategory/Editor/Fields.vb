@@ -17,18 +17,18 @@ Public Class Fields
     Implements IFields
     Private ReadOnly _cfg As Configuration
 
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelTitleLabel As Label
+    Public Property HeaderPanelSubTitleLabel As Label
     ''' <summary>
     ''' The constructor does not create this label, so it stays Nothing until something else assigns
     ''' it.
     ''' </summary>
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel As Label
 
-    Public Property AppScreenID As Integer? = 4359 Implements IFields.AppScreenID
-    Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-    Public Property MainCancelButton As Button Implements IFields.MainCancelButton
-    Public Property MainDeleteButton As Button Implements IFields.MainDeleteButton
+    Public Property AppScreenID As Integer? = 4359
+    Public Property MainSaveButton As Button
+    Public Property MainCancelButton As Button
+    Public Property MainDeleteButton As Button
     
     ''' <summary>
     ''' These context values are not part of IFields. They start as Nothing, so an unset value can
@@ -41,26 +41,26 @@ Public Class Fields
     Public Property ServiceItemTypeID As Integer? = Nothing
     Public Property HasProcessedAssetServiceItem As Boolean? = Nothing
 
-    Public Property FailureTypeIDComboBox_Label As Label Implements IFields.FailureTypeIDComboBox_Label
-    Public Property FailureTypeIDComboBox As ComboBox Implements IFields.FailureTypeIDComboBox
-    Public Property IsActiveCheckBox_Label As Label Implements IFields.IsActiveCheckBox_Label
-    Public Property IsActiveCheckBox As CheckBox Implements IFields.IsActiveCheckBox
-    Public Property IsRepairableCheckBox_Label As Label Implements IFields.IsRepairableCheckBox_Label
-    Public Property IsRepairableCheckBox As CheckBox Implements IFields.IsRepairableCheckBox
-    Public Property IsWarrantyCheckBox_Label As Label Implements IFields.IsWarrantyCheckBox_Label
-    Public Property IsWarrantyCheckBox As CheckBox Implements IFields.IsWarrantyCheckBox
-    Public Property WarrantyYearTextBox_Label As Label Implements IFields.WarrantyYearTextBox_Label
-    Public Property WarrantyYearTextBox As MaskedNumericTextBox(Of Integer) Implements IFields.WarrantyYearTextBox
-    Public Property IsPhotoReqOnNonRepairableFailureCheckBox_Label As Label Implements IFields.IsPhotoReqOnNonRepairableFailureCheckBox_Label
-    Public Property IsPhotoReqOnNonRepairableFailureCheckBox As CheckBox Implements IFields.IsPhotoReqOnNonRepairableFailureCheckBox
-    Public Property FailureCategoryIDComboBox_Label As Label Implements IFields.FailureCategoryIDComboBox_Label
-    Public Property FailureCategoryIDComboBox As ComboBox Implements IFields.FailureCategoryIDComboBox
-    Public Property IsInvoiceAsMajorRepairCheckBox_Label As Label Implements IFields.IsInvoiceAsMajorRepairCheckBox_Label
-    Public Property IsInvoiceAsMajorRepairCheckBox As CheckBox Implements IFields.IsInvoiceAsMajorRepairCheckBox
-    Public Property IsInvoiceAsPaintRepairBossCheckBox_Label As Label Implements IFields.IsInvoiceAsPaintRepairBossCheckBox_Label
-    Public Property IsInvoiceAsPaintRepairBossCheckBox As CheckBox Implements IFields.IsInvoiceAsPaintRepairBossCheckBox
-    Public Property IsInvoiceAsPaintRepairCannisterCheckBox_Label As Label Implements IFields.IsInvoiceAsPaintRepairCannisterCheckBox_Label
-    Public Property IsInvoiceAsPaintRepairCannisterCheckBox As CheckBox Implements IFields.IsInvoiceAsPaintRepairCannisterCheckBox
+    Public Property FailureTypeIDComboBox_Label As Label
+    Public Property FailureTypeIDComboBox As ComboBox
+    Public Property IsActiveCheckBox_Label As Label
+    Public Property IsActiveCheckBox As CheckBox
+    Public Property IsRepairableCheckBox_Label As Label
+    Public Property IsRepairableCheckBox As CheckBox
+    Public Property IsWarrantyCheckBox_Label As Label
+    Public Property IsWarrantyCheckBox As CheckBox
+    Public Property WarrantyYearTextBox_Label As Label
+    Public Property WarrantyYearTextBox As MaskedNumericTextBox(Of Integer)
+    Public Property IsPhotoReqOnNonRepairableFailureCheckBox_Label As Label
+    Public Property IsPhotoReqOnNonRepairableFailureCheckBox As CheckBox
+    Public Property FailureCategoryIDComboBox_Label As Label
+    Public Property FailureCategoryIDComboBox As ComboBox
+    Public Property IsInvoiceAsMajorRepairCheckBox_Label As Label
+    Public Property IsInvoiceAsMajorRepairCheckBox As CheckBox
+    Public Property IsInvoiceAsPaintRepairBossCheckBox_Label As Label
+    Public Property IsInvoiceAsPaintRepairBossCheckBox As CheckBox
+    Public Property IsInvoiceAsPaintRepairCannisterCheckBox_Label As Label
+    Public Property IsInvoiceAsPaintRepairCannisterCheckBox As CheckBox
 
     Public Sub New(configuration As Configuration)
         _cfg = configuration

@@ -18,17 +18,17 @@ Public Class Fields
 
     Private ReadOnly _cfg As Configuration
 
-    Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-    Public Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelClearButton
-    Public Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelFilterButton
-    Public Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
-    Public Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
-    Public Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapseButton
-    Public Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandButton
-    Public Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Filter_ValidationLabel
+    Public Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button
+    Public Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button
+    Public Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button
+    Public Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button
+    Public Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label
 
     ''' <summary>
     ''' This is a nullable screen identifier with a fixed initial value. Unlike the header and
@@ -36,7 +36,7 @@ Public Class Fields
     ''' </summary>
     Public Property AppScreenID As Integer? = 6042
 
-    Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
+    Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip
     ''' <summary>
     ''' Unlike Tabs, GridTab is not part of IFields. It is the only tab passed to the TabStrip at
     ''' the end of the constructor.

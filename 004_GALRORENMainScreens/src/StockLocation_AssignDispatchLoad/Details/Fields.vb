@@ -27,22 +27,22 @@ Namespace StockLocation_AssignDispatchLoad.Details
         ''' </summary>
         Private ReadOnly _cfg As Configuration
 
-        Property HeaderPanelTitleLabel As Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Property HeaderPanelSubTitleLabel As Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-        Property HeaderPanelUserInfoLabel As Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-        Property FilterPanelClearButton As Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelClearButton
-        Property FilterPanelFilterButton As Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelFilterButton
-        Property FilterPanelExpandedFilterLabel As Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
-        Property FilterPanelCollapsedFilterLabel As Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
-        Property FilterPanelCollapseButton As Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapseButton
-        Property FilterPanelExpandButton As Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandButton
-        Property Filter_ValidationLabel As Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Filter_ValidationLabel
+        Property HeaderPanelTitleLabel As Labels.Label
+        Property HeaderPanelSubTitleLabel As Labels.Label
+        Property HeaderPanelUserInfoLabel As Labels.Label
+        Property FilterPanelClearButton As Buttons.Button
+        Property FilterPanelFilterButton As Buttons.Button
+        Property FilterPanelExpandedFilterLabel As Labels.Label
+        Property FilterPanelCollapsedFilterLabel As Labels.Label
+        Property FilterPanelCollapseButton As Buttons.Button
+        Property FilterPanelExpandButton As Buttons.Button
+        Property Filter_ValidationLabel As Labels.Label
         ''' <summary>
         ''' This is a nullable per-instance value that starts at 5660 and is exposed through
         ''' IFields.
         ''' </summary>
-        Property AppScreenID As Integer? = 5660 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
-        Property Tabs As TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
+        Property AppScreenID As Integer? = 5660
+        Property Tabs As TabStrip
 
         Property MainTab As Tab
 

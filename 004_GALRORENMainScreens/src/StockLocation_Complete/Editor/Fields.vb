@@ -9,9 +9,9 @@ Public Class Fields
     Implements WinForms.Interfaces.IFields
 
     Private ReadOnly _cfg As Configuration
-    Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
     ''' <summary>
     ''' Nullable, so a screen can exist with no ID; this one is always given a fixed value here.
     ''' </summary>

@@ -238,7 +238,7 @@ Public Class Fields
     ''' Setters swap the control reference only. The security group, permission type, name and
     ''' height applied in the constructor are not carried over to a replacement control.
     ''' </summary>
-    Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
         Get
             Return _HeaderPanelTitleLabel
         End Get
@@ -247,7 +247,7 @@ Public Class Fields
         End Set
     End Property
 
-    Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
         Get
             Return _HeaderPanelSubTitleLabel
         End Get
@@ -256,7 +256,7 @@ Public Class Fields
         End Set
     End Property
 
-    Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
         Get
             Return _HeaderPanelUserInfoLabel
         End Get
@@ -265,7 +265,7 @@ Public Class Fields
         End Set
     End Property
 
-    Public Property AppScreenID As Integer? Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+    Public Property AppScreenID As Integer?
         Get
             Return _AppScreenID
         End Get
@@ -274,7 +274,7 @@ Public Class Fields
         End Set
     End Property
 
-    Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
+    Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
         Get
             Return _MainSaveButton
         End Get
@@ -283,7 +283,7 @@ Public Class Fields
         End Set
     End Property
 
-    Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
+    Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
         Get
             Return _MainCancelButton
         End Get

@@ -41,13 +41,13 @@ Namespace StockLocation_DispatchPallet.Editor
 			ParentStockLocationNameTextBox_Label.ControlPermissions.SecurityGroup = "Dispatch Pallet Add"
 		End Sub
 
-		Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-		Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-		Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-		Public Property AppScreenID As Integer? = 5647 Implements IFields.AppScreenID
+		Public Property HeaderPanelTitleLabel As Labels.Label
+		Public Property HeaderPanelSubTitleLabel As Labels.Label
+		Public Property HeaderPanelUserInfoLabel As Labels.Label
+		Public Property AppScreenID As Integer? = 5647
 
-		Public Property MainSaveButton As Buttons.Button Implements IFields.MainSaveButton
-		Public Property MainCancelButton As Buttons.Button Implements IFields.MainCancelButton
+		Public Property MainSaveButton As Buttons.Button
+		Public Property MainCancelButton As Buttons.Button
 
 		''' <summary>
 		''' Not controls: StockLocationID stays Nothing until the first successful save.

@@ -26,22 +26,22 @@ Public Class Fields
 
 #Region "Header"
 
-	Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-	Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-	Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+	Property HeaderPanelTitleLabel As Labels.Label
+	Property HeaderPanelSubTitleLabel As Labels.Label
+	Property HeaderPanelUserInfoLabel As Labels.Label
 
 #End Region
 
 #Region "Filter Panel"
 
-	Property FilterPanelClearButton As Buttons.Button Implements IFields.FilterPanelClearButton
-	Property FilterPanelFilterButton As Buttons.Button Implements IFields.FilterPanelFilterButton
-	Property FilterPanelExpandedFilterLabel As Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
-	Property FilterPanelCollapsedFilterLabel As Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
-	Property FilterPanelCollapseButton As Buttons.Button Implements IFields.FilterPanelCollapseButton
-	Property FilterPanelExpandButton As Buttons.Button Implements IFields.FilterPanelExpandButton
+	Property FilterPanelClearButton As Buttons.Button
+	Property FilterPanelFilterButton As Buttons.Button
+	Property FilterPanelExpandedFilterLabel As Labels.Label
+	Property FilterPanelCollapsedFilterLabel As Labels.Label
+	Property FilterPanelCollapseButton As Buttons.Button
+	Property FilterPanelExpandButton As Buttons.Button
 
-	Property Filter_ValidationLabel As Labels.Label Implements IFields.Filter_ValidationLabel
+	Property Filter_ValidationLabel As Labels.Label
 
 #End Region
 
@@ -52,31 +52,31 @@ Public Class Fields
 	''' controls below are created. The property is nullable and writable, so it can be set to
 	''' Nothing later.
 	''' </summary>
-	Property AppScreenID As Integer? = 6060 Implements IFields.AppScreenID
+	Property AppScreenID As Integer? = 6060
 
-	Property Tabs As TabStrip Implements IFields.Tabs
-	Property GridTab As Tab Implements IFields.GridTab
+	Property Tabs As TabStrip
+	Property GridTab As Tab
 
     ' Grid Filters
-    Public Property DispatchPalletStockLocationNameFilterTextBox As TextBoxes.NonMaskedTextBox Implements IFields.DispatchPalletStockLocationNameFilterTextBox
-    Public Property DispatchPalletStockLocationNameFilterTextBox_Label As Labels.Label Implements IFields.DispatchPalletStockLocationNameFilterTextBox_Label
+    Public Property DispatchPalletStockLocationNameFilterTextBox As TextBoxes.NonMaskedTextBox
+    Public Property DispatchPalletStockLocationNameFilterTextBox_Label As Labels.Label
 
-    Public Property LocationIDFilterComboBox As ComboBoxes.ComboBox Implements IFields.LocationIDFilterComboBox
-    Public Property LocationIDFilterComboBox_Label As Labels.Label Implements IFields.LocationIDFilterComboBox_Label
+    Public Property LocationIDFilterComboBox As ComboBoxes.ComboBox
+    Public Property LocationIDFilterComboBox_Label As Labels.Label
 
-    Public Property StockLocationStockLocationIDFilterComboBox As ComboBoxes.ComboBox Implements IFields.StockLocationStockLocationIDFilterComboBox
-    Public Property StockLocationStockLocationIDFilterComboBox_Label As Labels.Label Implements IFields.StockLocationStockLocationIDFilterComboBox_Label
+    Public Property StockLocationStockLocationIDFilterComboBox As ComboBoxes.ComboBox
+    Public Property StockLocationStockLocationIDFilterComboBox_Label As Labels.Label
 
-    Public Property DispatchLoadIDFilterComboBox As ComboBoxes.ComboBox Implements IFields.DispatchLoadIDFilterComboBox
-    Public Property DispatchLoadIDFilterComboBox_Label As Labels.Label Implements IFields.DispatchLoadIDFilterComboBox_Label
+    Public Property DispatchLoadIDFilterComboBox As ComboBoxes.ComboBox
+    Public Property DispatchLoadIDFilterComboBox_Label As Labels.Label
 
-    Public Property DispatchOrderIDFilterComboBox As ComboBoxes.ComboBox Implements IFields.DispatchOrderIDFilterComboBox
-    Public Property DispatchOrderIDFilterComboBox_Label As Labels.Label Implements IFields.DispatchOrderIDFilterComboBox_Label
+    Public Property DispatchOrderIDFilterComboBox As ComboBoxes.ComboBox
+    Public Property DispatchOrderIDFilterComboBox_Label As Labels.Label
 
-    Public Property FilterStockLocationStatusIDFilterComboBox As ComboBoxes.ComboBox Implements IFields.FilterStockLocationStatusIDFilterComboBox
-    Public Property FilterStockLocationStatusIDFilterComboBox_Label As Labels.Label Implements IFields.FilterStockLocationStatusIDFilterComboBox_Label
+    Public Property FilterStockLocationStatusIDFilterComboBox As ComboBoxes.ComboBox
+    Public Property FilterStockLocationStatusIDFilterComboBox_Label As Labels.Label
 
-    Public Property Grid As Grids.Grid Implements IFields.Grid
+    Public Property Grid As Grids.Grid
 
 #End Region
 

@@ -280,33 +280,33 @@ Public Class Fields
         Tabs.UseCustomKeyHandlers(_cfg)
     End Sub
 
-    Public Property AppScreenID As Integer? = 5560 Implements IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 5560
 
-    Public Shadows Property HeaderPanelTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-    Public Shadows Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-    Public Shadows Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Shadows Property HeaderPanelTitleLabel As Controls.Labels.Label
+    Public Shadows Property HeaderPanelSubTitleLabel As Controls.Labels.Label
+    Public Shadows Property HeaderPanelUserInfoLabel As Controls.Labels.Label
 
-    Public Property MainTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements IFields.MainTab
-    Public Property StockLocation_StockCageByHandlingUnitTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements IFields.StockLocation_StockCageByHandlingUnitTab
-    Public Property StockLocationMovement_HandlingUnitStockCageTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements IFields.StockLocationMovement_HandlingUnitStockCageTab
-    Public Property StockLocationMovement_HandlingUnitTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements IFields.StockLocationMovement_HandlingUnitTab
-    Public Shadows Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip Implements IFields.Tabs
+    Public Property MainTab As RalnoRo.WinForms.Layout.Tabs.Tab
+    Public Property StockLocation_StockCageByHandlingUnitTab As RalnoRo.WinForms.Layout.Tabs.Tab
+    Public Property StockLocationMovement_HandlingUnitStockCageTab As RalnoRo.WinForms.Layout.Tabs.Tab
+    Public Property StockLocationMovement_HandlingUnitTab As RalnoRo.WinForms.Layout.Tabs.Tab
+    Public Shadows Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip
 
-    Public Property MainSaveButton As Controls.Buttons.Button Implements IFields.MainSaveButton
-    Public Property MainCancelButton As Controls.Buttons.Button Implements IFields.MainCancelButton
-    Public Property PrintLabelButton As Controls.Buttons.Button Implements IFields.PrintLabelButton
-    Public Property Main_EditStockLocation_MoveButton As Controls.Buttons.Button Implements IFields.Main_EditStockLocation_MoveButton
+    Public Property MainSaveButton As Controls.Buttons.Button
+    Public Property MainCancelButton As Controls.Buttons.Button
+    Public Property PrintLabelButton As Controls.Buttons.Button
+    Public Property Main_EditStockLocation_MoveButton As Controls.Buttons.Button
 
-    Public Property StockLocationMovement_HandlingUnitStockCage_ItemStockLocationIDFilterComboBox As Controls.ComboBoxes.ComboBox Implements IFields.StockLocationMovement_HandlingUnitStockCage_ItemStockLocationIDFilterComboBox
-    Public Property StockLocationMovement_HandlingUnitStockCage_ItemStockLocationIDFilterComboBox_Label As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.StockLocationMovement_HandlingUnitStockCage_ItemStockLocationIDFilterComboBox_Label
+    Public Property StockLocationMovement_HandlingUnitStockCage_ItemStockLocationIDFilterComboBox As Controls.ComboBoxes.ComboBox
+    Public Property StockLocationMovement_HandlingUnitStockCage_ItemStockLocationIDFilterComboBox_Label As RalnoRo.WinForms.Controls.Labels.Label
 
     ''' <summary>
     ''' These three IDs start as Nothing, and nothing in this class assigns them. Callers must
     ''' handle Nothing until they are set from outside.
     ''' </summary>
-    Public Property HandlingUnitStockLocationID As Integer? = Nothing Implements IFields.HandlingUnitStockLocationID
-    Public Property PrevIsActive As Boolean? = Nothing Implements IFields.PrevIsActive
-    Public Property StockLocationID As Integer? = Nothing Implements IFields.StockLocationID
+    Public Property HandlingUnitStockLocationID As Integer? = Nothing
+    Public Property PrevIsActive As Boolean? = Nothing
+    Public Property StockLocationID As Integer? = Nothing
 
     ''' <summary>
     ''' Among these field controls, only AssetCountTextBox and StockCageCountTextBox implement
@@ -314,7 +314,7 @@ Public Class Fields
     ''' Fields type, not through IFields.
     ''' </summary>
     Public Property AssetCountTextBox_Label As Controls.Labels.Label
-    Public Property AssetCountTextBox As Controls.TextBoxes.MaskedNumericTextBox(Of Integer) Implements IFields.AssetCountTextBox
+    Public Property AssetCountTextBox As Controls.TextBoxes.MaskedNumericTextBox(Of Integer)
     Public Property ConsignmentClientNameTextBox_Label As Controls.Labels.Label
     Public Property ConsignmentClientNameTextBox As Controls.TextBoxes.NonMaskedTextBox
     Public Property IsActiveCheckBox_Label As Controls.Labels.Label
@@ -326,13 +326,13 @@ Public Class Fields
     Public Property ParentStockLocationNameTextBox_Label As Controls.Labels.Label
     Public Property ParentStockLocationNameTextBox As Controls.TextBoxes.NonMaskedTextBox
     Public Property StockCageCountTextBox_Label As Controls.Labels.Label
-    Public Property StockCageCountTextBox As Controls.TextBoxes.MaskedNumericTextBox(Of Integer) Implements IFields.StockCageCountTextBox
+    Public Property StockCageCountTextBox As Controls.TextBoxes.MaskedNumericTextBox(Of Integer)
     Public Property StockLocationNameTextBox_Label As Controls.Labels.Label
     Public Property StockLocationNameTextBox As Controls.TextBoxes.NonMaskedTextBox
 
-    Public Property StockLocation_StockCageByHandlingUnitGrid As Controls.Grids.Grid Implements IFields.StockLocation_StockCageByHandlingUnitGrid
-    Public Property StockLocationMovement_HandlingUnitStockCageGrid As Controls.Grids.Grid Implements IFields.StockLocationMovement_HandlingUnitStockCageGrid
-    Public Property StockLocationMovementGrid As Controls.Grids.Grid Implements IFields.StockLocationMovementGrid
+    Public Property StockLocation_StockCageByHandlingUnitGrid As Controls.Grids.Grid
+    Public Property StockLocationMovement_HandlingUnitStockCageGrid As Controls.Grids.Grid
+    Public Property StockLocationMovementGrid As Controls.Grids.Grid
 
 #Region "Columns Structure"
     ''' <summary>

@@ -23,36 +23,36 @@ Public Class Fields : Implements IFields
   ''' </summary>
   Private ReadOnly _cfg As Configuration
 
-  Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-  Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-  Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+  Public Property HeaderPanelTitleLabel As Label
+  Public Property HeaderPanelSubTitleLabel As Label
+  Public Property HeaderPanelUserInfoLabel As Label
 
-  Public Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-  Public Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-  Public Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-  Public Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-  Public Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-  Public Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
-  Public Property Filter_ValidationLabel As Label Implements IFields.Filter_ValidationLabel
+  Public Property FilterPanelClearButton As Button
+  Public Property FilterPanelFilterButton As Button
+  Public Property FilterPanelExpandedFilterLabel As Label
+  Public Property FilterPanelCollapsedFilterLabel As Label
+  Public Property FilterPanelCollapseButton As Button
+  Public Property FilterPanelExpandButton As Button
+  Public Property Filter_ValidationLabel As Label
   ''' <summary>
   ''' Screen number reported through IFields. Code that looks up this screen by number expects this
   ''' exact value.
   ''' </summary>
-  Public Property AppScreenID As Integer? = 5558 Implements IFields.AppScreenID
+  Public Property AppScreenID As Integer? = 5558
 
-  Public Property Tabs As TabStrip Implements IFields.Tabs
-  Public Property GridTab As Tab Implements IFields.GridTab
+  Public Property Tabs As TabStrip
+  Public Property GridTab As Tab
 
-  Public Property AddStockLocation_HandlingUnitButton As Button Implements IFields.AddButton
-  Public Property ExportReportButton As Button Implements IFields.ExportButton
+  Public Property AddStockLocation_HandlingUnitButton As Button
+  Public Property ExportReportButton As Button
 
   ''' <summary>
   ''' The handling-unit reference box is the IFields super filter, which is why its placeholder
   ''' reads "Super Filter". The other filter controls below are reached only through this class's
   ''' own properties.
   ''' </summary>
-  Public Property StockLocationNameFilterTextBox As NonMaskedTextBox Implements IFields.Super_FilterControl
-  Public Property StockLocationNameFilterTextBox_Label As Label Implements IFields.Super_FilterLabel
+  Public Property StockLocationNameFilterTextBox As NonMaskedTextBox
+  Public Property StockLocationNameFilterTextBox_Label As Label
   Public Property LocationIDFilterComboBox As ComboBox
   Public Property LocationIDFilterComboBox_Label As Label
 

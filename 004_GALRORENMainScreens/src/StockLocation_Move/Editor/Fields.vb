@@ -13,16 +13,16 @@ Namespace StockLocation_Move.Editor
         Implements IFields
         Private ReadOnly _cfg As Configuration
 
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
         ''' <summary>
         ''' Defaults to 6037 and can be replaced through IFields after construction.
         ''' </summary>
-        Public Property AppScreenID As Integer? = 6037 Implements IFields.AppScreenID
+        Public Property AppScreenID As Integer? = 6037
 
-        Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements IFields.MainSaveButton
-        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements IFields.MainCancelButton
+        Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
+        Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
         ''' <summary>
         ''' StockLocationID and StockLocationTypeID both start as Nothing, and this class never sets
         ''' them.

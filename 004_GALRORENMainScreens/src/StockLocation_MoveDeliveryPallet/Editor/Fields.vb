@@ -13,12 +13,12 @@ Namespace StockLocation_MoveDeliveryPallet.Editor
 Public Class Fields
     Implements RalnoRo.WinForms.Interfaces.IFields
     Private ReadOnly _cfg As Configuration
-    Property HeaderPanelTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-    Property HeaderPanelSubTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-    Property HeaderPanelUserInfoLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
-    Property AppScreenID As Integer? = 4169 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
-    Property MainSaveButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
-    Property MainCancelButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
+    Property HeaderPanelTitleLabel As Label
+    Property HeaderPanelSubTitleLabel As Label
+    Property HeaderPanelUserInfoLabel As Label
+    Property AppScreenID As Integer? = 4169
+    Property MainSaveButton As Button
+    Property MainCancelButton As Button
     ''' <summary>
     ''' Starts as Nothing, and nothing in this class assigns it.
     ''' </summary>

@@ -16,20 +16,20 @@ Namespace StockLocation_MoveDispatchPallet.Editor
 
     Private ReadOnly _cfg As Configuration
 
-    Public Property HeaderPanelTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel As Label
 
-    Public Property HeaderPanelSubTitleLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel As Label
 
-    Public Property HeaderPanelUserInfoLabel As Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel As Label
 
     ''' <summary>
     ''' Fixed screen number, reported through IFields.
     ''' </summary>
-    Public Property AppScreenID As Integer? = 5650 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 5650
 
-    Public Property MainSaveButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
+    Public Property MainSaveButton As Button
 
-    Public Property MainCancelButton As Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
+    Public Property MainCancelButton As Button
 
     ''' <summary>
     ''' These two values have no controls. While StockLocationID is Nothing, RefreshControls does

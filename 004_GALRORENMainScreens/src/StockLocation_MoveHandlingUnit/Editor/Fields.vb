@@ -17,16 +17,16 @@ Public Class Fields
 
 	Private ReadOnly _cfg As Configuration
 
-	Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-	Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-	Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+	Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+	Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+	Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
 	''' <summary>
 	''' The screen ID is fixed here and exposed through IFields.
 	''' </summary>
-	Public Property AppScreenID As Integer? = 5563 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
-	Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
-	Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
+	Public Property AppScreenID As Integer? = 5563
+	Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
+	Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
 
 	''' <summary>
 	''' Nothing means no handling unit is loaded. DataBinder uses this to decide between reading the

@@ -27,21 +27,21 @@ Partial Public Class Fields
 
 #Region " Properties "
 
-  Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-  Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-  Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-  Public Property AppScreenID As Integer? Implements IFields.AppScreenID
-  Public Property Tabs As TabStrip Implements IFields.Tabs
+  Public Property HeaderPanelTitleLabel As Label
+  Public Property HeaderPanelSubTitleLabel As Label
+  Public Property HeaderPanelUserInfoLabel As Label
+  Public Property AppScreenID As Integer?
+  Public Property Tabs As TabStrip
 
   ' Tabs
-  Public Property MainTab As Tab Implements IFields.MainTab
-  Public Property AssetTab As Tab Implements IFields.AssetTab
-  Public Property Movement_StockCageAssetTab As Tab Implements IFields.Movement_StockCageAssetTab
-  Public Property StockLocationMovement_StockCageTab As Tab Implements IFields.StockLocationMovement_StockCageTab
+  Public Property MainTab As Tab
+  Public Property AssetTab As Tab
+  Public Property Movement_StockCageAssetTab As Tab
+  Public Property StockLocationMovement_StockCageTab As Tab
 
   ' Main Buttons
-  Public Property MainSaveButton As Button Implements IFields.MainSaveButton
-  Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+  Public Property MainSaveButton As Button
+  Public Property MainCancelButton As Button
   Public Property PrintLabelButton As Button
   Public Property CloseStockCageButton As Button
   Public Property Main_EditStockLocation_MoveButton As Button
@@ -70,31 +70,31 @@ Partial Public Class Fields
 
   ' Textboxes
 
-  Public Property AddedTextTextBox_Label As Label Implements IFields.AddedTextTextBox_Label
-  Public Property AddedTextTextBox As NonMaskedTextBox Implements IFields.AddedTextTextBox
-  Public Property AssetCountTextBox_Label As Label Implements IFields.AssetCountTextBox_Label
-  Public Property AssetCountTextBox As MaskedNumericTextBox(Of Integer) Implements IFields.AssetCountTextBox
-  Public Property ClosedTextTextBox_Label As Label Implements IFields.ClosedTextTextBox_Label
-  Public Property ClosedTextTextBox As NonMaskedTextBox Implements IFields.ClosedTextTextBox
-  Public Property CompletedTextTextBox_Label As Label Implements IFields.CompletedTextTextBox_Label
-  Public Property CompletedTextTextBox As NonMaskedTextBox Implements IFields.CompletedTextTextBox
-  Public Property ConsignmentClientNameTextBox_Label As Label Implements IFields.ConsignmentClientNameTextBox_Label
-  Public Property ConsignmentClientNameTextBox As NonMaskedTextBox Implements IFields.ConsignmentClientNameTextBox
-  Public Property HandlingUnitStockLocationNameTextBox_Label As Label Implements IFields.HandlingUnitStockLocationNameTextBox_Label
-  Public Property HandlingUnitStockLocationNameTextBox As NonMaskedTextBox Implements IFields.HandlingUnitStockLocationNameTextBox
+  Public Property AddedTextTextBox_Label As Label
+  Public Property AddedTextTextBox As NonMaskedTextBox
+  Public Property AssetCountTextBox_Label As Label
+  Public Property AssetCountTextBox As MaskedNumericTextBox(Of Integer)
+  Public Property ClosedTextTextBox_Label As Label
+  Public Property ClosedTextTextBox As NonMaskedTextBox
+  Public Property CompletedTextTextBox_Label As Label
+  Public Property CompletedTextTextBox As NonMaskedTextBox
+  Public Property ConsignmentClientNameTextBox_Label As Label
+  Public Property ConsignmentClientNameTextBox As NonMaskedTextBox
+  Public Property HandlingUnitStockLocationNameTextBox_Label As Label
+  Public Property HandlingUnitStockLocationNameTextBox As NonMaskedTextBox
 
 
-  Public Property IsActiveCheckBox_Label As Label Implements IFields.IsActiveCheckBox_Label
-  Public Property IsActiveCheckBox As CheckBox Implements IFields.IsActiveCheckBox
-  Public Property IsInternalCheckBox_Label As Label Implements IFields.IsInternalCheckBox_Label
-  Public Property IsInternalCheckBox As CheckBox Implements IFields.IsInternalCheckBox
-  Public Property IsStockCageForeignAssetCheckBox_Label As Label Implements IFields.IsStockCageForeignAssetCheckBox_Label
-  Public Property IsStockCageForeignAssetCheckBox As CheckBox Implements IFields.IsStockCageForeignAssetCheckBox
-  Public Property IsStockCageRepatriationCheckBox_Label As Label Implements IFields.IsStockCageRepatriationCheckBox_Label
-  Public Property IsStockCageRepatriationCheckBox As CheckBox Implements IFields.IsStockCageRepatriationCheckBox
-  Public Property LayerCountTextBox_Label As Label Implements IFields.LayerCountTextBox_Label
-  Public Property LayerCountTextBox As MaskedNumericTextBox(Of Integer) Implements IFields.LayerCountTextBox
-  Public Property LocationNameTextBox_Label As Label Implements IFields.LocationNameTextBox_Label
+  Public Property IsActiveCheckBox_Label As Label
+  Public Property IsActiveCheckBox As CheckBox
+  Public Property IsInternalCheckBox_Label As Label
+  Public Property IsInternalCheckBox As CheckBox
+  Public Property IsStockCageForeignAssetCheckBox_Label As Label
+  Public Property IsStockCageForeignAssetCheckBox As CheckBox
+  Public Property IsStockCageRepatriationCheckBox_Label As Label
+  Public Property IsStockCageRepatriationCheckBox As CheckBox
+  Public Property LayerCountTextBox_Label As Label
+  Public Property LayerCountTextBox As MaskedNumericTextBox(Of Integer)
+  Public Property LocationNameTextBox_Label As Label
 
 #End Region
 

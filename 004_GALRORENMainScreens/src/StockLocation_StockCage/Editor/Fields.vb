@@ -22,15 +22,15 @@ Public Class Fields
 	Private ReadOnly _cfg As Configuration
 #Region " Variables "
 #Region " Header "
-	Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-	Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-	Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+	Public Property HeaderPanelTitleLabel As Label
+	Public Property HeaderPanelSubTitleLabel As Label
+	Public Property HeaderPanelUserInfoLabel As Label
 #End Region
 
 #Region " Properties "
-	Public Property AppScreenID As Integer? = 4661 Implements IFields.AppScreenID
-	Public Property MainCancelButton As Button Implements IFields.MainCancelButton
-	Public Property MainSaveButton As Button Implements IFields.MainSaveButton
+	Public Property AppScreenID As Integer? = 4661
+	Public Property MainCancelButton As Button
+	Public Property MainSaveButton As Button
 
 	''' <summary>
 	''' These nullable values start as Nothing, so "not set" can be told apart from False or zero
@@ -52,65 +52,65 @@ Public Class Fields
 #Region "Controls"
 
 
-	Public Property AssetTypeIDComboBox As ComboBox Implements IFields.AssetTypeIDComboBox
+	Public Property AssetTypeIDComboBox As ComboBox
 
-	Public Property AssetTypeIDComboBox_Label As Label Implements IFields.AssetTypeIDComboBox_Label
+	Public Property AssetTypeIDComboBox_Label As Label
 
-	Public Property ConsignmentClientIDComboBox As ComboBox Implements IFields.ConsignmentClientIDComboBox
+	Public Property ConsignmentClientIDComboBox As ComboBox
 
-	Public Property ConsignmentClientIDComboBox_Label As Label Implements IFields.ConsignmentClientIDComboBox_Label
+	Public Property ConsignmentClientIDComboBox_Label As Label
 
-	Public Property IsInternalCheckBox As CheckBox Implements IFields.IsInternalCheckBox
+	Public Property IsInternalCheckBox As CheckBox
 
-	Public Property IsInternalCheckBox_Label As Label Implements IFields.IsInternalCheckBox_Label
+	Public Property IsInternalCheckBox_Label As Label
 
-	Public Property IsStockCageForeignAssetCheckBox As CheckBox Implements IFields.IsStockCageForeignAssetCheckBox
+	Public Property IsStockCageForeignAssetCheckBox As CheckBox
 
-	Public Property IsStockCageForeignAssetCheckBox_Label As Label Implements IFields.IsStockCageForeignAssetCheckBox_Label
+	Public Property IsStockCageForeignAssetCheckBox_Label As Label
 
-	Public Property IsStockCageRepatriationCheckBox As CheckBox Implements IFields.IsStockCageRepatriationCheckBox
+	Public Property IsStockCageRepatriationCheckBox As CheckBox
 
-	Public Property IsStockCageRepatriationCheckBox_Label As Label Implements IFields.IsStockCageRepatriationCheckBox_Label
+	Public Property IsStockCageRepatriationCheckBox_Label As Label
 
-	Public Property LayerCountTextBox As MaskedNumericTextBox(Of Integer) Implements IFields.LayerCountTextBox
+	Public Property LayerCountTextBox As MaskedNumericTextBox(Of Integer)
 
-	Public Property LayerCountTextBox_Label As Label Implements IFields.LayerCountTextBox_Label
+	Public Property LayerCountTextBox_Label As Label
 
-	Public Property LocationIDComboBox As ComboBox Implements IFields.LocationIDComboBox
+	Public Property LocationIDComboBox As ComboBox
 
-	Public Property LocationIDComboBox_Label As Label Implements IFields.LocationIDComboBox_Label
+	Public Property LocationIDComboBox_Label As Label
 
-	Public Property StockCageFailureCategoryIDComboBox As ComboBox Implements IFields.StockCageFailureCategoryIDComboBox
+	Public Property StockCageFailureCategoryIDComboBox As ComboBox
 
-	Public Property StockCageFailureCategoryIDComboBox_Label As Label Implements IFields.StockCageFailureCategoryIDComboBox_Label
+	Public Property StockCageFailureCategoryIDComboBox_Label As Label
 
-	Public Property StockCageOwnerClientIDComboBox As ComboBox Implements IFields.StockCageOwnerClientIDComboBox
+	Public Property StockCageOwnerClientIDComboBox As ComboBox
 
-	Public Property StockCageOwnerClientIDComboBox_Label As Label Implements IFields.StockCageOwnerClientIDComboBox_Label
+	Public Property StockCageOwnerClientIDComboBox_Label As Label
 
-	Public Property StockCageReturnReasonIDComboBox As ComboBox Implements IFields.StockCageReturnReasonIDComboBox
+	Public Property StockCageReturnReasonIDComboBox As ComboBox
 
-	Public Property StockCageReturnReasonIDComboBox_Label As Label Implements IFields.StockCageReturnReasonIDComboBox_Label
+	Public Property StockCageReturnReasonIDComboBox_Label As Label
 
-	Public Property ParentStockLocationNameTextBox As NonMaskedTextBox Implements IFields.ParentStockLocationNameTextBox
+	Public Property ParentStockLocationNameTextBox As NonMaskedTextBox
 
-	Public Property ParentStockLocationNameTextBox_Label As Label Implements IFields.ParentStockLocationNameTextBox_Label
+	Public Property ParentStockLocationNameTextBox_Label As Label
 
-	Public Property StockCageAssetModelIDComboBox As ComboBox Implements IFields.StockCageAssetModelIDComboBox
+	Public Property StockCageAssetModelIDComboBox As ComboBox
 
-	Public Property StockCageAssetModelIDComboBox_Label As Label Implements IFields.StockCageAssetModelIDComboBox_Label
+	Public Property StockCageAssetModelIDComboBox_Label As Label
 
-	Public Property StockCageAssetStatusIDComboBox As ComboBox Implements IFields.StockCageAssetStatusIDComboBox
+	Public Property StockCageAssetStatusIDComboBox As ComboBox
 
-	Public Property StockCageAssetStatusIDComboBox_Label As Label Implements IFields.StockCageAssetStatusIDComboBox_Label
+	Public Property StockCageAssetStatusIDComboBox_Label As Label
 
-	Public Property StockCageServiceContractIDComboBox As ComboBox Implements IFields.StockCageServiceContractIDComboBox
+	Public Property StockCageServiceContractIDComboBox As ComboBox
 
-	Public Property StockCageServiceContractIDComboBox_Label As Label Implements IFields.StockCageServiceContractIDComboBox_Label
+	Public Property StockCageServiceContractIDComboBox_Label As Label
 
-	Public Property StockCageModelGroupIDComboBox As ComboBox Implements IFields.StockCageModelGroupIDComboBox
+	Public Property StockCageModelGroupIDComboBox As ComboBox
 
-	Public Property StockCageModelGroupIDComboBox_Label As Label Implements IFields.StockCageModelGroupIDComboBox_Label
+	Public Property StockCageModelGroupIDComboBox_Label As Label
 
 
 #End Region

@@ -31,29 +31,29 @@ Public Class Fields
 
 #Region " Header Info "
 
-    Public Property HeaderPanelTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel As Controls.Labels.Label
 
-    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label Implements IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel As Controls.Labels.Label
 
-    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel As Controls.Labels.Label
 
 #End Region
 
 #Region " Filter Panel "
 
-    Public Property FilterPanelClearButton As Controls.Buttons.Button Implements IFields.FilterPanelClearButton
+    Public Property FilterPanelClearButton As Controls.Buttons.Button
 
-    Public Property FilterPanelFilterButton As Controls.Buttons.Button Implements IFields.FilterPanelFilterButton
+    Public Property FilterPanelFilterButton As Controls.Buttons.Button
 
-    Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label Implements IFields.FilterPanelExpandedFilterLabel
+    Public Property FilterPanelExpandedFilterLabel As Controls.Labels.Label
 
-    Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label Implements IFields.FilterPanelCollapsedFilterLabel
+    Public Property FilterPanelCollapsedFilterLabel As Controls.Labels.Label
 
-    Public Property FilterPanelCollapseButton As Controls.Buttons.Button Implements IFields.FilterPanelCollapseButton
+    Public Property FilterPanelCollapseButton As Controls.Buttons.Button
 
-    Public Property FilterPanelExpandButton As Controls.Buttons.Button Implements IFields.FilterPanelExpandButton
+    Public Property FilterPanelExpandButton As Controls.Buttons.Button
 
-    Public Property Filter_ValidationLabel As Controls.Labels.Label Implements IFields.Filter_ValidationLabel
+    Public Property Filter_ValidationLabel As Controls.Labels.Label
 
 #End Region
 
@@ -63,9 +63,9 @@ Public Class Fields
     ''' </summary>
     Public Property AppScreenID As Integer? = 4044
 
-    Public Property Tabs As TabStrip Implements IFields.Tabs
+    Public Property Tabs As TabStrip
 
-    Public Property GridTab As Tab Implements IFields.GridTab
+    Public Property GridTab As Tab
 
     'Grid Panel Buttons
     Public Property AddStockLocation_StockCageButton As Controls.Buttons.Button

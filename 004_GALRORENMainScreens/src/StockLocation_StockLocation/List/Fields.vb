@@ -162,37 +162,37 @@ Namespace StockLocation_StockLocation.List
             Tabs.UseCustomKeyHandlers(_cfg)
         End Sub
 
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelClearButton
+        Public Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-        Public Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelFilterButton
+        Public Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-        Public Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
+        Public Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
+        Public Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapseButton
+        Public Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-        Public Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandButton
+        Public Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-        Public Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Filter_ValidationLabel
+        Public Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property AppScreenID As Integer? Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+        Public Property AppScreenID As Integer?
 
-        Public Property Tabs As TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
+        Public Property Tabs As TabStrip
 
-        Public Property GridTab As Tab Implements RalnoRo.WinForms.Interfaces.IFields.GridTab
+        Public Property GridTab As Tab
 
-        Public Property GridSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.GridSaveButton
+        Public Property GridSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-        Public Property GridCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.GridCancelButton
+        Public Property GridCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-        Public Property Report_TabReport As GALROREN.Common.Reports.StockLocation_StockLocation.Excel.Report Implements RalnoRo.WinForms.Interfaces.IFields.Report_TabReport
+        Public Property Report_TabReport As GALROREN.Common.Reports.StockLocation_StockLocation.Excel.Report
 
         ''' <summary>
         ''' This button is not an IFields member, and neither are the filter controls and Grid

@@ -19,7 +19,7 @@ Namespace Stocktake.Details
         ''' </summary>
         Private _HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property HeaderPanelTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
+        Public Property HeaderPanelTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label
             Get
                 Return _HeaderPanelTitleLabel
             End Get
@@ -30,7 +30,7 @@ Namespace Stocktake.Details
 
         Private _HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property HeaderPanelSubTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+        Public Property HeaderPanelSubTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label
             Get
                 Return _HeaderPanelSubTitleLabel
             End Get
@@ -41,7 +41,7 @@ Namespace Stocktake.Details
 
         Private _HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-        Public Property HeaderPanelUserInfoLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelUserInfoLabel() As RalnoRo.WinForms.Controls.Labels.Label
             Get
                 Return _HeaderPanelUserInfoLabel
             End Get
@@ -56,7 +56,7 @@ Namespace Stocktake.Details
         ''' </summary>
         Private _AppScreenID As Integer?
 
-        Public Property AppScreenID() As Integer? Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+        Public Property AppScreenID() As Integer?
             Get
                 Return _AppScreenID
             End Get
@@ -67,7 +67,7 @@ Namespace Stocktake.Details
 
         Private _Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip
 
-        Public Property Tabs() As RalnoRo.WinForms.Layout.Tabs.TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
+        Public Property Tabs() As RalnoRo.WinForms.Layout.Tabs.TabStrip
             Get
                 Return _Tabs
             End Get
@@ -78,7 +78,7 @@ Namespace Stocktake.Details
 
         Private _MainTab As RalnoRo.WinForms.Layout.Tabs.Tab
 
-        Public Property MainTab() As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.MainTab
+        Public Property MainTab() As RalnoRo.WinForms.Layout.Tabs.Tab
             Get
                 Return _MainTab
             End Get

@@ -28,16 +28,16 @@ Namespace StocktakeAsset.Details
 		''' </summary>
 		Private ReadOnly _cfg As Base.Configuration
 
-		Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-		Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-		Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+		Property HeaderPanelTitleLabel As Label
+		Property HeaderPanelSubTitleLabel As Label
+		Property HeaderPanelUserInfoLabel As Label
 
-		Property FilterPanelClearButton As Button Implements IFields.FilterPanelClearButton
-		Property FilterPanelFilterButton As Button Implements IFields.FilterPanelFilterButton
-		Property FilterPanelExpandedFilterLabel As Label Implements IFields.FilterPanelExpandedFilterLabel
-		Property FilterPanelCollapsedFilterLabel As Label Implements IFields.FilterPanelCollapsedFilterLabel
-		Property FilterPanelCollapseButton As Button Implements IFields.FilterPanelCollapseButton
-		Property FilterPanelExpandButton As Button Implements IFields.FilterPanelExpandButton
+		Property FilterPanelClearButton As Button
+		Property FilterPanelFilterButton As Button
+		Property FilterPanelExpandedFilterLabel As Label
+		Property FilterPanelCollapsedFilterLabel As Label
+		Property FilterPanelCollapseButton As Button
+		Property FilterPanelExpandButton As Button
 		''' <summary>
 		''' Unlike the filter panel members above, this label is not part of IFields.
 		''' </summary>

@@ -39,111 +39,111 @@ Namespace StocktakeAsset.Editor
 
 #Region " Intrinsic Properties "
 
-        Public Property [HeaderPanelTitleLabel] As Labels.Label Implements IFields.HeaderPanelTitleLabel
+        Public Property [HeaderPanelTitleLabel] As Labels.Label
 
-        Public Property [HeaderPanelSubTitleLabel] As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
+        Public Property [HeaderPanelSubTitleLabel] As Labels.Label
 
-        Public Property [HeaderPanelUserInfoLabel] As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property [HeaderPanelUserInfoLabel] As Labels.Label
 
         ''' <summary>
         ''' This is the only intrinsic property with a default value. Every identifier, flag and
         ''' name below starts as Nothing.
         ''' </summary>
-        Public Property [AppScreenID] As Integer? = 5722 Implements IFields.AppScreenID
-        Public Property [MainSaveButton] As Buttons.Button Implements IFields.MainSaveButton
-        Public Property [MainCancelButton] As Buttons.Button Implements IFields.MainCancelButton
-        Public Property [Main_AddStockLocationButton] As Buttons.Button Implements IFields.Main_AddStockLocationButton
-        Public Property [Main_AddPhotoButton] As Buttons.Button Implements IFields.Main_AddPhotoButton
-        Public Property [Main_ViewPhotoButton] As Buttons.Button Implements IFields.Main_ViewPhotoButton
+        Public Property [AppScreenID] As Integer? = 5722
+        Public Property [MainSaveButton] As Buttons.Button
+        Public Property [MainCancelButton] As Buttons.Button
+        Public Property [Main_AddStockLocationButton] As Buttons.Button
+        Public Property [Main_AddPhotoButton] As Buttons.Button
+        Public Property [Main_ViewPhotoButton] As Buttons.Button
 
         ''' <summary>
         ''' Nothing means no value has been set, which is not the same as 0. Check HasValue before
         ''' using the ID in a lookup or comparison.
         ''' </summary>
-        Public Property [AssetID] As Integer? = Nothing Implements IFields.AssetID
+        Public Property [AssetID] As Integer? = Nothing
 
-        Public Property [AssetStatusID] As Integer? = Nothing Implements IFields.AssetStatusID
+        Public Property [AssetStatusID] As Integer? = Nothing
 
-        Public Property [AssetTypeID] As Integer? = Nothing Implements IFields.AssetTypeID
+        Public Property [AssetTypeID] As Integer? = Nothing
 
-        Public Property [ConsignmentClientID] As Integer? = Nothing Implements IFields.ConsignmentClientID
+        Public Property [ConsignmentClientID] As Integer? = Nothing
 
-        Public Property [DispatchOrderAvailableToProcessByUID] As Integer? = Nothing Implements IFields.DispatchOrderAvailableToProcessByUID
+        Public Property [DispatchOrderAvailableToProcessByUID] As Integer? = Nothing
 
-        Public Property [DispatchOrderID] As Integer? = Nothing Implements IFields.DispatchOrderID
+        Public Property [DispatchOrderID] As Integer? = Nothing
 
-        Public Property [FileRefID] As Integer? = Nothing Implements IFields.FileRefID
+        Public Property [FileRefID] As Integer? = Nothing
 
         ''' <summary>
         ''' These nullable flags have three states. Comparing Nothing with = gives Nothing, and If
         ''' treats that as False. An unset flag and a False flag therefore take the same branch
         ''' unless HasValue is checked first.
         ''' </summary>
-        Public Property [IsAllFoundInAssetAudit] As Boolean? = Nothing Implements IFields.IsAllFoundInAssetAudit
+        Public Property [IsAllFoundInAssetAudit] As Boolean? = Nothing
 
-        Public Property [IsAllInvalidAsset] As Boolean? = Nothing Implements IFields.IsAllInvalidAsset
+        Public Property [IsAllInvalidAsset] As Boolean? = Nothing
 
-        Public Property [IsAssetModelReq] As Boolean? = Nothing Implements IFields.IsAssetModelReq
+        Public Property [IsAssetModelReq] As Boolean? = Nothing
 
-        Public Property [IsBadgeClientReq] As Boolean? = Nothing Implements IFields.IsBadgeClientReq
+        Public Property [IsBadgeClientReq] As Boolean? = Nothing
 
-        Public Property [IsCompositeModuleSerialNoReq] As Boolean? = Nothing Implements IFields.IsCompositeModuleSerialNoReq
+        Public Property [IsCompositeModuleSerialNoReq] As Boolean? = Nothing
 
-        Public Property [IsGasRegulator] As Boolean? = Nothing Implements IFields.IsGasRegulator
+        Public Property [IsGasRegulator] As Boolean? = Nothing
 
-        Public Property [IsLabelClientReq] As Boolean? = Nothing Implements IFields.IsLabelClientReq
+        Public Property [IsLabelClientReq] As Boolean? = Nothing
 
-        Public Property [IsManufacturerSerialNoReq] As Boolean? = Nothing Implements IFields.IsManufacturerSerialNoReq
+        Public Property [IsManufacturerSerialNoReq] As Boolean? = Nothing
 
-        Public Property [IsModuleSerialNoReq] As Boolean? = Nothing Implements IFields.IsModuleSerialNoReq
+        Public Property [IsModuleSerialNoReq] As Boolean? = Nothing
 
-        Public Property [LocationID] As Integer? = Nothing Implements IFields.LocationID
+        Public Property [LocationID] As Integer? = Nothing
 
-        Public Property [ServiceContractID] As Integer? = Nothing Implements IFields.ServiceContractID
+        Public Property [ServiceContractID] As Integer? = Nothing
 
-        Public Property [StocktakeAssetID] As Integer? = Nothing Implements IFields.StocktakeAssetID
+        Public Property [StocktakeAssetID] As Integer? = Nothing
 
-        Public Property [StocktakeID] As Integer? = Nothing Implements IFields.StocktakeID
+        Public Property [StocktakeID] As Integer? = Nothing
 
-        Public Property [StocktakeItemStatusID] As Integer? = Nothing Implements IFields.StocktakeItemStatusID
+        Public Property [StocktakeItemStatusID] As Integer? = Nothing
 
-        Public Property [StocktakeStockLocationID] As Integer? = Nothing Implements IFields.StocktakeStockLocationID
+        Public Property [StocktakeStockLocationID] As Integer? = Nothing
 
-        Public Property [HasCheckInPhoto] As Boolean? = Nothing Implements IFields.HasCheckInPhoto
+        Public Property [HasCheckInPhoto] As Boolean? = Nothing
 
-        Public Property [IsDispatchLayer] As Boolean? = Nothing Implements IFields.IsDispatchLayer
+        Public Property [IsDispatchLayer] As Boolean? = Nothing
 
-        Public Property [IsForeignAsset] As Boolean? = Nothing Implements IFields.IsForeignAsset
+        Public Property [IsForeignAsset] As Boolean? = Nothing
 
-        Public Property [IsInternalStockCageReq] As Boolean? = Nothing Implements IFields.IsInternalStockCageReq
+        Public Property [IsInternalStockCageReq] As Boolean? = Nothing
 
-        Public Property [IsStockLayer] As Boolean? = Nothing Implements IFields.IsStockLayer
+        Public Property [IsStockLayer] As Boolean? = Nothing
 
-        Public Property [IsStockLayerRequired] As Boolean? = Nothing Implements IFields.IsStockLayerRequired
+        Public Property [IsStockLayerRequired] As Boolean? = Nothing
 
-        Public Property [ReSortParentStockLocationName_IsInternal] As Boolean? = Nothing Implements IFields.ReSortParentStockLocationName_IsInternal
+        Public Property [ReSortParentStockLocationName_IsInternal] As Boolean? = Nothing
 
-        Public Property [ScreenConveyorModeID] As Integer? = Nothing Implements IFields.ScreenConveyorModeID
+        Public Property [ScreenConveyorModeID] As Integer? = Nothing
 
-        Public Property [SuggestedStockLocationID] As Integer? = Nothing Implements IFields.SuggestedStockLocationID
+        Public Property [SuggestedStockLocationID] As Integer? = Nothing
 
-        Public Property [WorkflowTypeTrafficlightID] As Integer? = Nothing Implements IFields.WorkflowTypeTrafficlightID
+        Public Property [WorkflowTypeTrafficlightID] As Integer? = Nothing
 
-        Public Property [AssetStatusTrafficLightID] As Integer? = Nothing Implements IFields.AssetStatusTrafficLightID
+        Public Property [AssetStatusTrafficLightID] As Integer? = Nothing
 
-        Public Property [IsDispatchPalletAssetWithReSort] As Boolean? = Nothing Implements IFields.IsDispatchPalletAssetWithReSort
+        Public Property [IsDispatchPalletAssetWithReSort] As Boolean? = Nothing
 
-        Public Property [StocktakeItemStatusTrafficLightID] As Integer? = Nothing Implements IFields.StocktakeItemStatusTrafficLightID
+        Public Property [StocktakeItemStatusTrafficLightID] As Integer? = Nothing
 
-        Public Property [IsStockCageAssetWithoutReSort] As Boolean? = Nothing Implements IFields.IsStockCageAssetWithoutReSort
+        Public Property [IsStockCageAssetWithoutReSort] As Boolean? = Nothing
 
         ''' <summary>
         ''' Starts as Nothing rather than an empty string. Calling a String member such as Length on
         ''' it throws until a value is assigned.
         ''' </summary>
-        Public Property [StocktakeFullName] As String = Nothing Implements IFields.StocktakeFullName
+        Public Property [StocktakeFullName] As String = Nothing
 
-        Public Property [HasModuleSerialNo] As Boolean? = Nothing Implements IFields.HasModuleSerialNo
+        Public Property [HasModuleSerialNo] As Boolean? = Nothing
 
 #End Region
 
@@ -153,62 +153,62 @@ Namespace StocktakeAsset.Editor
         ''' Each input is paired with a _Label property. The constructor gives the label the same
         ''' security group as its input, but only the input gets a DesignPermissionType.
         ''' </summary>
-        Public Property [AssetSerialNoTextBox_Label] As Labels.Label Implements IFields.AssetSerialNoTextBox_Label
-        Public Property [AssetSerialNoTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.AssetSerialNoTextBox
-        Public Property [AssetStatusNameTextBox_Label] As Labels.Label Implements IFields.AssetStatusNameTextBox_Label
-        Public Property [AssetStatusNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.AssetStatusNameTextBox
-        Public Property [AssetTypeNameTextBox_Label] As Labels.Label Implements IFields.AssetTypeNameTextBox_Label
-        Public Property [AssetTypeNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.AssetTypeNameTextBox
-        Public Property [BadgeClientIDComboBox_Label] As Labels.Label Implements IFields.BadgeClientIDComboBox_Label
-        Public Property [BadgeClientIDComboBox] As ComboBoxes.ComboBox Implements IFields.BadgeClientIDComboBox
-        Public Property [CompositeOwnerClientNameTextBox_Label] As Labels.Label Implements IFields.CompositeOwnerClientNameTextBox_Label
-        Public Property [CompositeOwnerClientNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.CompositeOwnerClientNameTextBox
-        Public Property [ConsignmentClientNameTextBox_Label] As Labels.Label Implements IFields.ConsignmentClientNameTextBox_Label
-        Public Property [ConsignmentClientNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.ConsignmentClientNameTextBox
-        Public Property [DispatchOrderNoTextBox_Label] As Labels.Label Implements IFields.DispatchOrderNoTextBox_Label
-        Public Property [DispatchOrderNoTextBox] As TextBoxes.MaskedNumericTextBox(Of Integer) Implements IFields.DispatchOrderNoTextBox
-        Public Property [LabelClientIDComboBox_Label] As Labels.Label Implements IFields.LabelClientIDComboBox_Label
-        Public Property [LabelClientIDComboBox] As ComboBoxes.ComboBox Implements IFields.LabelClientIDComboBox
-        Public Property [ManufacturerIDComboBox_Label] As Labels.Label Implements IFields.ManufacturerIDComboBox_Label
-        Public Property [ManufacturerIDComboBox] As ComboBoxes.ComboBox Implements IFields.ManufacturerIDComboBox
-        Public Property [ManufacturerSerialNoTextBox_Label] As Labels.Label Implements IFields.ManufacturerSerialNoTextBox_Label
-        Public Property [ManufacturerSerialNoTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.ManufacturerSerialNoTextBox
-        Public Property [ManufactureYearComboBox_Label] As Labels.Label Implements IFields.ManufactureYearComboBox_Label
-        Public Property [ManufactureYearComboBox] As ComboBoxes.ComboBox Implements IFields.ManufactureYearComboBox
-        Public Property [ModelGroupNameTextBox_Label] As Labels.Label Implements IFields.ModelGroupNameTextBox_Label
-        Public Property [ModelGroupNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.ModelGroupNameTextBox
-        Public Property [ModuleSerialNoTextBox_Label] As Labels.Label Implements IFields.ModuleSerialNoTextBox_Label
-        Public Property [ModuleSerialNoTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.ModuleSerialNoTextBox
-        Public Property [ReturnReasonNameTextBox_Label] As Labels.Label Implements IFields.ReturnReasonNameTextBox_Label
-        Public Property [ReturnReasonNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.ReturnReasonNameTextBox
-        Public Property [ServiceContractNameTextBox_Label] As Labels.Label Implements IFields.ServiceContractNameTextBox_Label
-        Public Property [ServiceContractNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.ServiceContractNameTextBox
-        Public Property [CriticalFailureCategoryNameTextBox_Label] As Labels.Label Implements IFields.CriticalFailureCategoryNameTextBox_Label
-        Public Property [CriticalFailureCategoryNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.CriticalFailureCategoryNameTextBox
-        Public Property [HasStocktakeAssetFileCheckBox_Label] As Labels.Label Implements IFields.HasStocktakeAssetFileCheckBox_Label
-        Public Property [HasStocktakeAssetFileCheckBox] As CheckBoxes.CheckBox Implements IFields.HasStocktakeAssetFileCheckBox
-        Public Property [LayerCountTextBox_Label] As Labels.Label Implements IFields.LayerCountTextBox_Label
-        Public Property [LayerCountTextBox] As MaskedNumericTextBox(Of Integer) Implements IFields.LayerCountTextBox
-        Public Property [ParentStockLocationFullNameTextBox_Label] As Labels.Label Implements IFields.ParentStockLocationFullNameTextBox_Label
-        Public Property [ParentStockLocationFullNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.ParentStockLocationFullNameTextBox
-        Public Property [ReSortParentStockLocationNameTextBox_Label] As Labels.Label Implements IFields.ReSortParentStockLocationNameTextBox_Label
-        Public Property [ReSortParentStockLocationNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.ReSortParentStockLocationNameTextBox
-        Public Property [ReSortStockLayerStockLocationNameTextBox_Label] As Labels.Label Implements IFields.ReSortStockLayerStockLocationNameTextBox_Label
-        Public Property [ReSortStockLayerStockLocationNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.ReSortStockLayerStockLocationNameTextBox
-        Public Property [StockLocationFullNameTextBox_Label] As Labels.Label Implements IFields.StockLocationFullNameTextBox_Label
-        Public Property [StockLocationFullNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.StockLocationFullNameTextBox
-        Public Property [SuggestedParentStockLocationFullNameTextBox_Label] As Labels.Label Implements IFields.SuggestedParentStockLocationFullNameTextBox_Label
-        Public Property [SuggestedParentStockLocationFullNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.SuggestedParentStockLocationFullNameTextBox
-        Public Property [SuggestedStockLocationNameTextBox_Label] As Labels.Label Implements IFields.SuggestedStockLocationNameTextBox_Label
-        Public Property [SuggestedStockLocationNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.SuggestedStockLocationNameTextBox
-        Public Property [WorkflowTypeNameTextBox_Label] As Labels.Label Implements IFields.WorkflowTypeNameTextBox_Label
-        Public Property [WorkflowTypeNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.WorkflowTypeNameTextBox
-        Public Property [AssetModelIDComboBox_Label] As Labels.Label Implements IFields.AssetModelIDComboBox_Label
-        Public Property [AssetModelIDComboBox] As ComboBoxes.ComboBox Implements IFields.AssetModelIDComboBox
-        Public Property [StockLocationNameTextBox_Label] As Labels.Label Implements IFields.StockLocationNameTextBox_Label
-        Public Property [StockLocationNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.StockLocationNameTextBox
-        Public Property [StocktakeItemStatusNameTextBox_Label] As Labels.Label Implements IFields.StocktakeItemStatusNameTextBox_Label
-        Public Property [StocktakeItemStatusNameTextBox] As TextBoxes.NonMaskedTextBox Implements IFields.StocktakeItemStatusNameTextBox
+        Public Property [AssetSerialNoTextBox_Label] As Labels.Label
+        Public Property [AssetSerialNoTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [AssetStatusNameTextBox_Label] As Labels.Label
+        Public Property [AssetStatusNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [AssetTypeNameTextBox_Label] As Labels.Label
+        Public Property [AssetTypeNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [BadgeClientIDComboBox_Label] As Labels.Label
+        Public Property [BadgeClientIDComboBox] As ComboBoxes.ComboBox
+        Public Property [CompositeOwnerClientNameTextBox_Label] As Labels.Label
+        Public Property [CompositeOwnerClientNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [ConsignmentClientNameTextBox_Label] As Labels.Label
+        Public Property [ConsignmentClientNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [DispatchOrderNoTextBox_Label] As Labels.Label
+        Public Property [DispatchOrderNoTextBox] As TextBoxes.MaskedNumericTextBox(Of Integer)
+        Public Property [LabelClientIDComboBox_Label] As Labels.Label
+        Public Property [LabelClientIDComboBox] As ComboBoxes.ComboBox
+        Public Property [ManufacturerIDComboBox_Label] As Labels.Label
+        Public Property [ManufacturerIDComboBox] As ComboBoxes.ComboBox
+        Public Property [ManufacturerSerialNoTextBox_Label] As Labels.Label
+        Public Property [ManufacturerSerialNoTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [ManufactureYearComboBox_Label] As Labels.Label
+        Public Property [ManufactureYearComboBox] As ComboBoxes.ComboBox
+        Public Property [ModelGroupNameTextBox_Label] As Labels.Label
+        Public Property [ModelGroupNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [ModuleSerialNoTextBox_Label] As Labels.Label
+        Public Property [ModuleSerialNoTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [ReturnReasonNameTextBox_Label] As Labels.Label
+        Public Property [ReturnReasonNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [ServiceContractNameTextBox_Label] As Labels.Label
+        Public Property [ServiceContractNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [CriticalFailureCategoryNameTextBox_Label] As Labels.Label
+        Public Property [CriticalFailureCategoryNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [HasStocktakeAssetFileCheckBox_Label] As Labels.Label
+        Public Property [HasStocktakeAssetFileCheckBox] As CheckBoxes.CheckBox
+        Public Property [LayerCountTextBox_Label] As Labels.Label
+        Public Property [LayerCountTextBox] As MaskedNumericTextBox(Of Integer)
+        Public Property [ParentStockLocationFullNameTextBox_Label] As Labels.Label
+        Public Property [ParentStockLocationFullNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [ReSortParentStockLocationNameTextBox_Label] As Labels.Label
+        Public Property [ReSortParentStockLocationNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [ReSortStockLayerStockLocationNameTextBox_Label] As Labels.Label
+        Public Property [ReSortStockLayerStockLocationNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [StockLocationFullNameTextBox_Label] As Labels.Label
+        Public Property [StockLocationFullNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [SuggestedParentStockLocationFullNameTextBox_Label] As Labels.Label
+        Public Property [SuggestedParentStockLocationFullNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [SuggestedStockLocationNameTextBox_Label] As Labels.Label
+        Public Property [SuggestedStockLocationNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [WorkflowTypeNameTextBox_Label] As Labels.Label
+        Public Property [WorkflowTypeNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [AssetModelIDComboBox_Label] As Labels.Label
+        Public Property [AssetModelIDComboBox] As ComboBoxes.ComboBox
+        Public Property [StockLocationNameTextBox_Label] As Labels.Label
+        Public Property [StockLocationNameTextBox] As TextBoxes.NonMaskedTextBox
+        Public Property [StocktakeItemStatusNameTextBox_Label] As Labels.Label
+        Public Property [StocktakeItemStatusNameTextBox] As TextBoxes.NonMaskedTextBox
 
 #End Region
 

@@ -156,10 +156,10 @@ Namespace StocktakeAssetAudit.Details
             '' // Be sure to enable the CustomKeyHandler so we can set focus to KeyDown/Up.
             Tabs.UseCustomKeyHandlers(_cfg)
         End Sub
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+        Public Property HeaderPanelTitleLabel As Label
 
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
 
         Public Property AppScreenID As Integer? = 5816 ' // ManageStocktakeAssetAuditImport
 

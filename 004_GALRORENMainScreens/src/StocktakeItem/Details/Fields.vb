@@ -242,7 +242,7 @@ Namespace StocktakeItem.Details
 
 		End Sub
 
-		Public Shadows Property AppScreenID As Integer? = 5718 Implements Interfaces.IFields.AppScreenID
+		Public Shadows Property AppScreenID As Integer? = 5718
 
 		''' <summary>
 		''' Neither of these is set in the constructor. They stay Nothing until a caller assigns
@@ -253,24 +253,24 @@ Namespace StocktakeItem.Details
 		Public Shadows Property StocktakeID As Integer? = Nothing
 		Public Shadows Property StocktakeItemGrid As RalnoRo.WinForms.Controls.Grids.Grid
 
-		Public Shadows Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelTitleLabel
-		Public Shadows Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelSubTitleLabel
-		Public Shadows Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements Interfaces.IFields.HeaderPanelUserInfoLabel
-		Public Shadows Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button Implements Interfaces.IFields.FilterPanelClearButton
+		Public Shadows Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+		Public Shadows Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+		Public Shadows Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
+		Public Shadows Property FilterPanelClearButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-		Public Shadows Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button Implements Interfaces.IFields.FilterPanelFilterButton
+		Public Shadows Property FilterPanelFilterButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-		Public Shadows Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements Interfaces.IFields.FilterPanelExpandedFilterLabel
+		Public Shadows Property FilterPanelExpandedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-		Public Shadows Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label Implements Interfaces.IFields.FilterPanelCollapsedFilterLabel
+		Public Shadows Property FilterPanelCollapsedFilterLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-		Public Shadows Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button Implements Interfaces.IFields.FilterPanelCollapseButton
+		Public Shadows Property FilterPanelCollapseButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-		Public Shadows Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button Implements Interfaces.IFields.FilterPanelExpandButton
+		Public Shadows Property FilterPanelExpandButton As RalnoRo.WinForms.Controls.Buttons.Button
 
-		Public Shadows Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label Implements Interfaces.IFields.Filter_ValidationLabel
+		Public Shadows Property Filter_ValidationLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-		Public Shadows Property Tabs As Layout.Tabs.TabStrip Implements Interfaces.IFields.Tabs
+		Public Shadows Property Tabs As Layout.Tabs.TabStrip
 
 		Public Shadows Property StocktakeItemTab As Layout.Tabs.Tab
 

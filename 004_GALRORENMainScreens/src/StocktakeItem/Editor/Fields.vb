@@ -19,14 +19,14 @@ Namespace StocktakeItem.Editor
 
 		#Region " Main Framework Defined Controls "
 
-		Public Property HeaderPanelTitleLabel As Labels.Label Implements IFields.HeaderPanelTitleLabel
-		Public Property HeaderPanelSubTitleLabel As Labels.Label Implements IFields.HeaderPanelSubTitleLabel
-		Public Property HeaderPanelUserInfoLabel As Labels.Label Implements IFields.HeaderPanelUserInfoLabel
-		Public Property AppScreenID As Integer? = 5719 Implements IFields.AppScreenID
+		Public Property HeaderPanelTitleLabel As Labels.Label
+		Public Property HeaderPanelSubTitleLabel As Labels.Label
+		Public Property HeaderPanelUserInfoLabel As Labels.Label
+		Public Property AppScreenID As Integer? = 5719
 
 		'Getters
-		Public Property MainSaveButton As Buttons.Button Implements IFields.MainSaveButton
-		Public Property MainCancelButton As Buttons.Button Implements IFields.MainCancelButton
+		Public Property MainSaveButton As Buttons.Button
+		Public Property MainCancelButton As Buttons.Button
 
 		#End Region
 

@@ -46,22 +46,22 @@ Public Class Fields
         Me.StocktakeIDComboBox_Label.ControlPermissions.SecurityGroup = "Stocktake"
 
     End Sub
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
     'Lookups
 
     'Display Only Fields
 
     'Security Fields
-    Public Property AppScreenID As Integer? = 5865 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 5865
 
     'Control Fields
-    Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainSaveButton
-    Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.MainCancelButton
+    Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
+    Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
 
     'Primary Datasource
-    Public Property StocktakeStockLocationID As Integer? = Nothing Implements RalnoRo.WinForms.Interfaces.IFields.PrimaryID
+    Public Property StocktakeStockLocationID As Integer? = Nothing
     Public Property StocktakeTypeID As Integer? = Nothing
     Public Property HandlingUnitStockLocationID As Integer? = Nothing
     Public Property LocationID As Integer? = Nothing

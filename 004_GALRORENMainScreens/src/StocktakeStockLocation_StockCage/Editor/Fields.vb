@@ -39,24 +39,24 @@ Public Class Fields : Implements IFields
     ''' <summary>
     ''' Header Panel Title Label
     ''' </summary>
-    Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel As Label
     ''' <summary>
     ''' Header Panel Sub Title Label
     ''' </summary>
-    Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel As Label
     ''' <summary>
     ''' Header Panel User Info Label
     ''' </summary>
-    Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-    Public Property AppScreenID As Integer? = 5859 Implements IFields.AppScreenID
+    Public Property HeaderPanelUserInfoLabel As Label
+    Public Property AppScreenID As Integer? = 5859
     ''' <summary>
     ''' Main Save Button (not always visible)
     ''' </summary>
-    Public Property MainSaveButton As Button Implements IFields.MainSaveButton
+    Public Property MainSaveButton As Button
     ''' <summary>
     ''' Main Cancel Button (always visible)
     ''' </summary>
-    Public Property MainCancelButton As Button Implements IFields.MainCancelButton
+    Public Property MainCancelButton As Button
 #End Region
 
     ''' <summary>

@@ -11,11 +11,11 @@ Public Class Fields
 
     Private ReadOnly _cfg As Configuration
 
-    Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label
+    Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label
 
-    Public Property AppScreenID As Integer? = 5365 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+    Public Property AppScreenID As Integer? = 5365
 
     Public Property MainSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
     Public Property MainCancelButton As RalnoRo.WinForms.Controls.Buttons.Button

@@ -95,12 +95,12 @@ Namespace TemplateFile.List
             Public Shared Property EditTemplateFileButton As GridColumn
         End Structure
         Public WithEvents GridTab As Tab
-        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel 'Name used by code so not prefixed.
-        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel 'Name used by code so not prefixed.
-        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel 'Name used by code so not prefixed.
-        Public Property AppScreenID As Integer? = 5364 Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+        Public Property HeaderPanelTitleLabel As RalnoRo.WinForms.Controls.Labels.Label 'Name used by code so not prefixed.
+        Public Property HeaderPanelSubTitleLabel As RalnoRo.WinForms.Controls.Labels.Label 'Name used by code so not prefixed.
+        Public Property HeaderPanelUserInfoLabel As RalnoRo.WinForms.Controls.Labels.Label 'Name used by code so not prefixed.
+        Public Property AppScreenID As Integer? = 5364
         'Tabs
-        Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
+        Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip
         'Buttons
         Public WithEvents AddTemplateFileButton As RalnoRo.WinForms.Controls.Buttons.Button
         'Grid

@@ -20,14 +20,14 @@ Namespace UndoDispatchApprovalImport.Details
 
 #Region "Settings"
 
-      Public Property HeaderPanelTitleLabel As Label Implements Interfaces.IFields.HeaderPanelTitleLabel
-      Public Property HeaderPanelSubTitleLabel As Label Implements Interfaces.IFields.HeaderPanelSubTitleLabel
-      Public Property HeaderPanelUserInfoLabel As Label Implements Interfaces.IFields.HeaderPanelUserInfoLabel
+      Public Property HeaderPanelTitleLabel As Label
+      Public Property HeaderPanelSubTitleLabel As Label
+      Public Property HeaderPanelUserInfoLabel As Label
       ''' <summary>
       ''' Not part of IFields, unlike the header labels and the tab strip.
       ''' </summary>
       Public Property AppScreenID As Integer? = 6052
-      Public Property Tabs As TabStrip Implements Interfaces.IFields.Tabs
+      Public Property Tabs As TabStrip
 
       Public Property UndoDispatchApproval_ValidImportTab As Tab
       Public Property UndoDispatchApproval_InvalidImportTab As Tab

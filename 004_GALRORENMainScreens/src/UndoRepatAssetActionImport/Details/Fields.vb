@@ -142,10 +142,10 @@ Namespace UndoRepatAssetActionImport.Details
             Tabs.UseCustomKeyHandlers(_cfg)
         End Sub
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-        Public Property AppScreenID As Integer? = 6031 Implements IFields.AppScreenID
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
+        Public Property AppScreenID As Integer? = 6031
         Public Property Tabs As TabStrip
         Public Property UndoRepatAssetAction_ValidImportTab As Tab
         Public Property UndoRepatAssetAction_InvalidImportTab As Tab

@@ -34,7 +34,7 @@ Public Class Fields
 #Region " Public Properties "
 
     'Interface Objects
-    Public Property HeaderPanelTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelTitleLabel
+    Public Property HeaderPanelTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label
         Set(value As RalnoRo.WinForms.Controls.Labels.Label)
             _HeaderPanelTitleLabel = value
         End Set
@@ -42,7 +42,7 @@ Public Class Fields
             Return _HeaderPanelTitleLabel
         End Get
     End Property
-    Public Property HeaderPanelSubTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelSubTitleLabel
+    Public Property HeaderPanelSubTitleLabel() As RalnoRo.WinForms.Controls.Labels.Label
         Set(value As RalnoRo.WinForms.Controls.Labels.Label)
             _HeaderPanelSubTitleLabel = value
         End Set
@@ -50,7 +50,7 @@ Public Class Fields
             Return _HeaderPanelSubTitleLabel
         End Get
     End Property
-    Public Property HeaderPanelUserInfoLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelUserInfoLabel() As RalnoRo.WinForms.Controls.Labels.Label
         Set(value As RalnoRo.WinForms.Controls.Labels.Label)
             _HeaderPanelUserInfoLabel = value
         End Set
@@ -58,7 +58,7 @@ Public Class Fields
             Return _HeaderPanelUserInfoLabel
         End Get
     End Property
-    Public Property FilterPanelClearButton() As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelClearButton
+    Public Property FilterPanelClearButton() As RalnoRo.WinForms.Controls.Buttons.Button
         Set(value As RalnoRo.WinForms.Controls.Buttons.Button)
             _FilterPanelClearButton = value
         End Set
@@ -66,7 +66,7 @@ Public Class Fields
             Return _FilterPanelClearButton
         End Get
     End Property
-    Public Property FilterPanelFilterButton() As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelFilterButton
+    Public Property FilterPanelFilterButton() As RalnoRo.WinForms.Controls.Buttons.Button
         Set(value As RalnoRo.WinForms.Controls.Buttons.Button)
             _FilterPanelFilterButton = value
         End Set
@@ -74,7 +74,7 @@ Public Class Fields
             Return _FilterPanelFilterButton
         End Get
     End Property
-    Public Property FilterPanelExpandedFilterLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandedFilterLabel
+    Public Property FilterPanelExpandedFilterLabel() As RalnoRo.WinForms.Controls.Labels.Label
         Set(value As RalnoRo.WinForms.Controls.Labels.Label)
             _FilterPanelExpandedFilterLabel = value
         End Set
@@ -82,7 +82,7 @@ Public Class Fields
             Return _FilterPanelExpandedFilterLabel
         End Get
     End Property
-    Public Property FilterPanelCollapsedFilterLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapsedFilterLabel
+    Public Property FilterPanelCollapsedFilterLabel() As RalnoRo.WinForms.Controls.Labels.Label
         Set(value As RalnoRo.WinForms.Controls.Labels.Label)
             _FilterPanelCollapsedFilterLabel = value
         End Set
@@ -90,7 +90,7 @@ Public Class Fields
             Return _FilterPanelCollapsedFilterLabel
         End Get
     End Property
-    Public Property FilterPanelCollapseButton() As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelCollapseButton
+    Public Property FilterPanelCollapseButton() As RalnoRo.WinForms.Controls.Buttons.Button
         Set(value As RalnoRo.WinForms.Controls.Buttons.Button)
             _FilterPanelCollapseButton = value
         End Set
@@ -98,7 +98,7 @@ Public Class Fields
             Return _FilterPanelCollapseButton
         End Get
     End Property
-    Public Property FilterPanelExpandButton() As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.FilterPanelExpandButton
+    Public Property FilterPanelExpandButton() As RalnoRo.WinForms.Controls.Buttons.Button
         Set(value As RalnoRo.WinForms.Controls.Buttons.Button)
             _FilterPanelExpandButton = value
         End Set
@@ -106,7 +106,7 @@ Public Class Fields
             Return _FilterPanelExpandButton
         End Get
     End Property
-    Public Property Filter_ValidationLabel() As RalnoRo.WinForms.Controls.Labels.Label Implements RalnoRo.WinForms.Interfaces.IFields.Filter_ValidationLabel
+    Public Property Filter_ValidationLabel() As RalnoRo.WinForms.Controls.Labels.Label
         Set(value As RalnoRo.WinForms.Controls.Labels.Label)
             _Filter_ValidationLabel = value
         End Set
@@ -116,7 +116,7 @@ Public Class Fields
     End Property
 
     'Screen Object
-    Public Property AppScreenID() As Nullable(Of Integer) Implements RalnoRo.WinForms.Interfaces.IFields.AppScreenID
+    Public Property AppScreenID() As Nullable(Of Integer)
         Set(value As Nullable(Of Integer))
             _AppScreenID = value
         End Set
@@ -124,7 +124,7 @@ Public Class Fields
             Return _AppScreenID
         End Get
     End Property
-    Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip Implements RalnoRo.WinForms.Interfaces.IFields.Tabs
+    Public Property Tabs As RalnoRo.WinForms.Layout.Tabs.TabStrip
         Set(value As RalnoRo.WinForms.Layout.Tabs.TabStrip)
             _Tabs = value
         End Set
@@ -132,7 +132,7 @@ Public Class Fields
             Return _Tabs
         End Get
     End Property
-    Public Property GridTab As RalnoRo.WinForms.Layout.Tabs.Tab Implements RalnoRo.WinForms.Interfaces.IFields.GridTab
+    Public Property GridTab As RalnoRo.WinForms.Layout.Tabs.Tab
         Set(value As RalnoRo.WinForms.Layout.Tabs.Tab)
             _GridTab = value
         End Set
@@ -140,7 +140,7 @@ Public Class Fields
             Return _GridTab
         End Get
     End Property
-    Public Property GridSaveButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.GridSaveButton
+    Public Property GridSaveButton As RalnoRo.WinForms.Controls.Buttons.Button
         Set(value As RalnoRo.WinForms.Controls.Buttons.Button)
             _GridSaveButton = value
         End Set
@@ -148,7 +148,7 @@ Public Class Fields
             Return _GridSaveButton
         End Get
     End Property
-    Public Property GridCancelButton As RalnoRo.WinForms.Controls.Buttons.Button Implements RalnoRo.WinForms.Interfaces.IFields.GridCancelButton
+    Public Property GridCancelButton As RalnoRo.WinForms.Controls.Buttons.Button
         Set(value As RalnoRo.WinForms.Controls.Buttons.Button)
             _GridCancelButton = value
         End Set

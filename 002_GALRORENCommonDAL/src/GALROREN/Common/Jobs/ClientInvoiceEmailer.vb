@@ -59,7 +59,7 @@ Namespace Global.GALROREN.Common.Jobs
         ' GetTempPath ends in a separator, so a document name INV1 gives <temp>INV1.pdf.
         Dim filePath As String = IO.Path.GetTempPath & filename & fileExt
 
-        If Not report.SaveAsPDF(fullpath:=filePath) Then
+        If Not report.SaveAsPDF(fileFullName:=filePath) Then
           ' Error ...
           Return JobCriticalErrorResult(report.ErrorMessage)
         End If
@@ -75,7 +75,7 @@ Namespace Global.GALROREN.Common.Jobs
           ' Save Reference in Database ...
           Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                              clientInvoiceID:=clientInvoiceID,
-                                                                                             clientFileID:=uploadFileResult.FileRefID,
+                                                                                             fileRefID:=uploadFileResult.FileRefID,
                                                                                              isPDFFile:=True,
                                                                                              isCSVFile:=True,
                                                                                              isAttachment:=True)

@@ -39,8 +39,8 @@ Namespace Global.GALROREN.Common.Jobs
       Dim cacheItem As DAL.Framework.CacheItem = APSV.DataLayer.ClientInvoice_List.Get(
         invoiceFromDate:=Nothing,
         invoiceToDate:=Nothing,
-        dateInvoicedFrom:=Nothing,
-        dateInvoicedTo:=Nothing,
+        invoiceDateFrom:=Nothing,
+        invoiceDateTo:=Nothing,
         clientID:=Nothing,
         divisionID:=Nothing,
         clientCostCentreID:=Nothing,
@@ -103,7 +103,7 @@ Namespace Global.GALROREN.Common.Jobs
               ' Save Reference in Database ...
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
-                                                                                                 clientFileID:=uploadFileResult.FileRefID,
+                                                                                                 fileRefID:=uploadFileResult.FileRefID,
                                                                                                  isPDFFile:=True,
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
@@ -137,7 +137,7 @@ Namespace Global.GALROREN.Common.Jobs
               ' Save Reference in Database ...
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
-                                                                                                 clientFileID:=uploadFileResult.FileRefID,
+                                                                                                 fileRefID:=uploadFileResult.FileRefID,
                                                                                                  isPDFFile:=True,
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
@@ -171,7 +171,7 @@ Namespace Global.GALROREN.Common.Jobs
               ' Save Reference in Database ...
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
-                                                                                                 clientFileID:=uploadFileResult.FileRefID,
+                                                                                                 fileRefID:=uploadFileResult.FileRefID,
                                                                                                  isPDFFile:=True,
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
@@ -205,7 +205,7 @@ Namespace Global.GALROREN.Common.Jobs
               ' Save Reference in Database ...
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
-                                                                                                 clientFileID:=uploadFileResult.FileRefID,
+                                                                                                 fileRefID:=uploadFileResult.FileRefID,
                                                                                                  isPDFFile:=True,
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
@@ -239,7 +239,7 @@ Namespace Global.GALROREN.Common.Jobs
               ' Save Reference in Database ...
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
-                                                                                                 clientFileID:=uploadFileResult.FileRefID,
+                                                                                                 fileRefID:=uploadFileResult.FileRefID,
                                                                                                  isPDFFile:=True,
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
@@ -273,7 +273,7 @@ Namespace Global.GALROREN.Common.Jobs
               ' Save Reference in Database ...
               Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                                  clientInvoiceID:=clientInvoiceID,
-                                                                                                 clientFileID:=uploadFileResult.FileRefID,
+                                                                                                 fileRefID:=uploadFileResult.FileRefID,
                                                                                                  isPDFFile:=True,
                                                                                                  isCSVFile:=False,
                                                                                                  isAttachment:=False)
@@ -300,7 +300,7 @@ Namespace Global.GALROREN.Common.Jobs
 
         ' A render failure ends the job even though this invoice's data files may already be
         ' uploaded.
-        If Not report.SaveAsPDF(fullpath:=invoiceFilePath) Then
+        If Not report.SaveAsPDF(fileFullName:=invoiceFilePath) Then
           ' Error ...
           Return JobCriticalErrorResult(report.ErrorMessage)
         End If
@@ -317,7 +317,7 @@ Namespace Global.GALROREN.Common.Jobs
           ' Save Reference in Database ...
           Dim procResult As DAL.Framework.ProcResult = APSV.DataLayer.ClientInvoiceFile.Save(clientInvoiceFileID:=Nothing,
                                                                                              clientInvoiceID:=clientInvoiceID,
-                                                                                             clientFileID:=fileRefID,
+                                                                                             fileRefID:=fileRefID,
                                                                                              isPDFFile:=True,
                                                                                              isCSVFile:=False,
                                                                                              isAttachment:=True)

@@ -79,42 +79,42 @@ Namespace Global.GALROREN.Common.Jobs
                     Case 2
 
                         ' Processing Summary Report
-                        CSV = CSVReportHelper.ExportSalesOrderLine_ProcessingSummary(ClientID:=ClientID, FromDate:=StartDate, ToDate:=EndDate)
+                        CSV = CSVReportHelper.ExportSalesOrderLine_ProcessingSummary(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
                     Case 3
 
                         ' Checked In Breakdown Report
-                        CSV = CSVReportHelper.ExportSalesOrderLine_CheckedInBreakdown(ClientID:=ClientID, FromDate:=StartDate, ToDate:=EndDate)
+                        CSV = CSVReportHelper.ExportSalesOrderLine_CheckedInBreakdown(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
                     Case 8
 
                         ' Stock shelf re-sort breakdown report
-                        CSV = CSVReportHelper.ExportSalesOrderLine_StockCageReSortBreakdown(ClientID:=ClientID, FromDate:=StartDate, ToDate:=EndDate)
+                        CSV = CSVReportHelper.ExportSalesOrderLine_StockCageReSortBreakdown(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
                     Case 4
 
                         ' Processing Breakdown Report
-                        CSV = CSVReportHelper.ExportSalesOrderLine_ProcessingBreakdown(ClientID:=ClientID, FromDate:=StartDate, ToDate:=EndDate)
+                        CSV = CSVReportHelper.ExportSalesOrderLine_ProcessingBreakdown(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
                     Case 5
 
                         ' Destruction Breakdown Report
-                        CSV = CSVReportHelper.ExportSalesOrderLine_DestructionBreakdown(ClientID:=ClientID, FromDate:=StartDate, ToDate:=EndDate)
+                        CSV = CSVReportHelper.ExportSalesOrderLine_DestructionBreakdown(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
                     Case 1
 
                         ' Checked In Photo Breakdown Report
-                        CSV = CSVReportHelper.ExportSalesOrderLine_CheckInPhotoBreakdown(ClientID:=ClientID, FromDate:=StartDate, ToDate:=EndDate)
+                        CSV = CSVReportHelper.ExportSalesOrderLine_CheckInPhotoBreakdown(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
                     Case 6
 
                         ' Asset Summary Report
-                        CSV = CSVReportHelper.ExportSalesOrderLine_AssetSummary(ClientID:=ClientID, FromDate:=StartDate, ToDate:=EndDate)
+                        CSV = CSVReportHelper.ExportSalesOrderLine_AssetSummary(consignmentClientID:=ClientID, checkedInDateFrom:=StartDate, checkedInDateTo:=EndDate)
 
                     Case 7
 
                         ' Asset Breakdown Report
-                        CSV = CSVReportHelper.ExportSalesOrderLine_AssetBreakdown(ClientID:=ClientID, FromDate:=StartDate, ToDate:=EndDate)
+                        CSV = CSVReportHelper.ExportSalesOrderLine_AssetBreakdown(consignmentClientID:=ClientID, checkedInDateFrom:=StartDate, checkedInDateTo:=EndDate)
 
                     ' Types 9 and 10 reuse the asset summary and breakdown exporters with
                     ' positional arguments. The dates sit in the seventh and eighth positions, so
@@ -132,12 +132,12 @@ Namespace Global.GALROREN.Common.Jobs
                     Case 11
 
                         ' Asset Storage Report
-                        CSV = CSVReportHelper.ExportAssetStorage(FromDate:=StartDate, ToDate:=EndDate, ClientID:=ClientID)
+                        CSV = CSVReportHelper.ExportAssetStorage(FromDate:=StartDate, ToDate:=EndDate, ConsignmentClientID:=ClientID)
 
                     Case 12
 
                         ' Asset Storage Summary Report
-                        CSV = CSVReportHelper.ExportAssetStorage_Summary(FromDate:=StartDate, ToDate:=EndDate, ClientID:=ClientID)
+                        CSV = CSVReportHelper.ExportAssetStorage_Summary(FromDate:=StartDate, ToDate:=EndDate, ConsignmentClientID:=ClientID)
 
                 End Select
 
@@ -170,7 +170,7 @@ Namespace Global.GALROREN.Common.Jobs
                         Continue For
                     Else
                         ' We now need to upload the file
-                        UploadResult = FileUploadHelper.UploadFile(ReportCSV, 2, ClientID, DocumentName, CreateReportFile:=True) ' Removed the .xlsx extension, now just a CSV
+                        UploadResult = FileUploadHelper.UploadFile(ReportCSV, 2, ClientID, DocumentName, deleteSourceFile:=True) ' Removed the .xlsx extension, now just a CSV
                         ' The CSV text is uploaded under DocumentName with no file extension. An
                         ' upload failure ends the job, and every later report stays pending.
                         If UploadResult.IsCriticalError Then Return JobCriticalErrorResult(String.Format("{0} uploading the file:{1}{1}* {2}", "An error occurred while", vbNewLine, UploadResult.CriticalErrorMessage))

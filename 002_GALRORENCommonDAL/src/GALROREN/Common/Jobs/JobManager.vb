@@ -44,7 +44,7 @@ Namespace Global.GALROREN.Common.Jobs
       If eventLogID Is Nothing Then
         Dim userName As String = If(dbUserID.HasValue, dbUserID.Value.ToString, Environment.UserName)
         Dim eventResult = APSV.DataLayer.EventLog.Save(Nothing, jobName, jobRow.Field(Of Integer?)(DAL.Silos.DBScheduleJob.Fields.JOBID),
-                                                       scheduleDateTime, scheduleID, schedulerID, userName, defID)
+                                                       scheduleDateTime, scheduleID, schedulerID, userName, If(isSchedule.GetValueOrDefault, EventType.Schedule, EventType.Local))
         If eventResult.Success Then eventLogID = eventResult.ReturnValue
       End If
 

@@ -77,7 +77,7 @@ Namespace Global.GALROREN.Common.Reports.DispatchOrder.Custom
                     .AddItem(caption:="Dispatch Order No:", field:=GALROREN.Common.DAL.Silos.DispatchOrder.Fields.DISPATCHORDERNOTEXT)
                 End With
 
-                _report.AddSection(sectionItem:= .ToSection(), spacerType:=SpacerType.Full)
+                _report.AddSection(section:= .ToSection(), spacerType:=SpacerType.Full)
             End With
         End Sub
 
@@ -89,7 +89,7 @@ Namespace Global.GALROREN.Common.Reports.DispatchOrder.Custom
                 .AddColumn(field:=SalesOrderLine_ByDispatchOrderID.Fields.ASSETMODELNAME, columnType:=ColumnType.TextColumn, caption:="Model")
                 .AddColumn(field:=SalesOrderLine_ByDispatchOrderID.Fields.DISPATCHLAYERSTOCKLOCATIONFULLNAME, columnType:=ColumnType.TextColumn, caption:="Dispatch Pallet")
 
-                _report.AddSection(sectionItem:= .ToSection(), spacerType:=SpacerType.Full)
+                _report.AddSection(section:= .ToSection(), spacerType:=SpacerType.Full)
             End With
 
 

@@ -59,7 +59,7 @@ Namespace Global.GALROREN.Common.Reports.SalesOrderLine_CheckInChanges.Excel
         Private Sub SalesOrderLine_CheckInChangeListGrid()
             ' The grid uses the same data view as the report. Subtotals are turned off, and
             ' borders are not drawn on blank cells.
-            Dim reportSection As GridSection = New GridSection(pageType:=_report.PageType, dataSource:=_salesOrderLine_CheckInChangeListCacheItem.Data, borders:=AbstractBorderType.None, applyBorderToBlankCell:=False, fontSize:=8, showSubTotal:=False, aggregateLeftHandSideText:="Total")
+            Dim reportSection As GridSection = New GridSection(pageType:=_report.PageType, dataSource:=_salesOrderLine_CheckInChangeListCacheItem.Data, borders:=AbstractBorderType.None, applyBorderToBlankCell:=False, fontSize:=8, groupByTotals:=False, aggregateLeftHandSideText:="Total")
 
             reportSection.AddColumn(field:=Silos.SalesOrderLine_CheckInChangeList.Fields.ASSETSERIALNO,
                                     ColumnType:=TextColumn,
