@@ -50,3 +50,7 @@ INSERT INTO dbo.RemoteServer (RemoteServerID, ServerTypeID, AdminName, DisplayNa
 VALUES (3, 4, 'SecurityWebService', 'Security Web Service', :'security_host', (:'security_port')::integer, false, true)
 ON CONFLICT (RemoteServerID) DO UPDATE SET ServerName = EXCLUDED.ServerName, Port = EXCLUDED.Port;
 UPDATE dbo.Config SET SecurityWebServiceURL = 'http://' || :'security_host' || ':' || :'security_port' || '/';
+
+-- MainForm.StartSession reads the config row's AppInstanceID; the database GALROREN_THN is the THN
+-- instance (Enums.DBAppInstance.THN = 2).
+UPDATE dbo.Config SET AppInstanceID = 2 WHERE AppInstanceID IS NULL;

@@ -282,6 +282,32 @@ RETURNS SETOF dbo.Permissions_row LANGUAGE sql STABLE AS $$
     ORDER BY g.SecurityGroupName
 $$;
 
+-- Silos/DBUserPermission: one user's permission per security group, by user name (default the calling
+-- user), as MainForm.StartSession gives SecurityContext. Same rules as usp_Permissions_GetPermissions.
+CREATE TYPE dbo.DBUserPermission_row AS (DBUserID integer, IsFullAccess boolean, IsNotAccessDenied boolean,
+    PermissionTypeAdminName text, PermissionTypeID integer, PermissionTypeName text, ProcName text,
+    SecurityGroupAdminName text, SecurityGroupID integer, SecurityGroupName text, SQLRoleName text, UserName text,
+    UserRoleID integer, UserRoleName text);
+
+CREATE FUNCTION dbo.usp_Permissions_GetDBUserPermission(UserName text DEFAULT NULL)
+RETURNS SETOF dbo.DBUserPermission_row LANGUAGE sql STABLE AS $$
+    WITH role AS (
+        SELECT r.*, u.DBUserID, u.UserName AS DBUserName,
+               EXISTS (SELECT 1 FROM dbo.DBUserRoleSecurity rs JOIN dbo.DBSecurityGroup g ON g.SecurityGroupID = rs.SecurityGroupID
+                       WHERE rs.UserRoleID = r.UserRoleID AND g.IsUniversalFullAccess AND rs.PermissionTypeID = 1) AS IsUniversal
+        FROM dbo.DBUser u JOIN dbo.DBUserRole r ON r.UserRoleID = u.UserRoleID
+        WHERE CASE WHEN $1 IS NULL THEN u.DBUserID = dbo.fn_CurrentDBUserID() ELSE lower(u.UserName) = lower($1) END
+    )
+    SELECT role.DBUserID, p.PermissionTypeID = 1, p.PermissionTypeID <> 3, p.AdminName, p.PermissionTypeID,
+           p.PermissionTypeName, NULL::text, g.AdminName, g.SecurityGroupID, g.SecurityGroupName, role.SQLRoleName,
+           role.DBUserName, role.UserRoleID, role.UserRoleName
+    FROM role
+    JOIN dbo.DBSecurityGroup g ON true
+    LEFT JOIN dbo.DBUserRoleSecurity rs ON rs.UserRoleID = role.UserRoleID AND rs.SecurityGroupID = g.SecurityGroupID
+    JOIN dbo.DBPermissionType p ON p.PermissionTypeID = CASE WHEN role.IsUniversal THEN 1 ELSE rs.PermissionTypeID END
+    ORDER BY g.SecurityGroupName
+$$;
+
 CREATE TYPE dbo.PermissionType_row AS (AdminName text, IsAccessDenied boolean, IsFullAccess boolean,
     IsNotAccessDenied boolean, IsNotReadOnly boolean, IsReadOnly boolean, PermissionTypeID integer, PermissionTypeName text);
 

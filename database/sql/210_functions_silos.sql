@@ -2551,7 +2551,7 @@ $$;
 
 -- Silos/ClientInvoice_List
 CREATE TYPE dbo."usp_getclientinvoice_list_row" AS ("clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "fromdate" date, "invoicedate" date, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypeid" integer, "invoicetypename" text, "salesorderid" integer, "salesorderno" integer, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer, "clientinvoicegroupname" text, "invoiceref" text, "hasassetactivity" boolean, "hasassetstorage" boolean, "hascostplustransport" boolean, "hasmonthlyfee" boolean, "haspalletstorage" boolean, "accountmanageremailaddress" text, "accountmanageruserdisplayname" text, "hastonnedestroyed" boolean, "filterinvoicestatusid" integer, "totalpriceexcvat" numeric, "isemailinvoice" boolean);
-CREATE FUNCTION dbo."usp_getclientinvoice_list"("invoicedatefrom" date DEFAULT NULL, "invoicedateto" date DEFAULT NULL, "statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "invoiceref" text DEFAULT NULL, "filterinvoicestatusid" integer DEFAULT NULL)
+CREATE FUNCTION dbo."usp_getclientinvoice_list"("invoicedatefrom" date DEFAULT NULL, "invoicedateto" date DEFAULT NULL, "statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "invoiceref" text DEFAULT NULL, "filterinvoicestatusid" integer DEFAULT NULL, "invoicefromdate" date DEFAULT NULL, "invoicetodate" date DEFAULT NULL, "divisionid" integer DEFAULT NULL, "clientcostcentreid" integer DEFAULT NULL, "notinclientinvoicefiletypeid" integer DEFAULT NULL, "clientinvoicefiletypeid" integer DEFAULT NULL, "filterlist" text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
     SELECT t."clientid",
            t."clientinvoicegroupid",
@@ -2902,14 +2902,14 @@ RETURNS SETOF dbo."usp_getclientinvoicefile_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/ClientInvoiceFile
-CREATE FUNCTION dbo."usp_saveclientinvoicefile"(INOUT "clientinvoicefileid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL, "isclientvisible" boolean DEFAULT NULL, "isinvoice" boolean DEFAULT NULL, "isstatement" boolean DEFAULT NULL)
+CREATE FUNCTION dbo."usp_saveclientinvoicefile"(INOUT "clientinvoicefileid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL, "isclientvisible" boolean DEFAULT NULL, "isinvoice" boolean DEFAULT NULL, "isstatement" boolean DEFAULT NULL, "ispdffile" boolean DEFAULT NULL, "iscsvfile" boolean DEFAULT NULL, "isattachment" boolean DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."clientinvoicefile" AS t ("clientinvoiceid", "filerefid", "isclientvisible", "isinvoice", "isstatement") VALUES ($2, $3, coalesce($4, false), coalesce($5, false), coalesce($6, false)) RETURNING t."clientinvoicefileid" INTO "usp_saveclientinvoicefile"."clientinvoicefileid";
+        INSERT INTO dbo."clientinvoicefile" AS t ("clientinvoiceid", "filerefid", "isclientvisible", "isinvoice", "isstatement", "ispdffile", "iscsvfile", "isattachment") VALUES ($2, $3, coalesce($4, false), coalesce($5, false), coalesce($6, false), coalesce($7, false), coalesce($8, false), coalesce($9, false)) RETURNING t."clientinvoicefileid" INTO "usp_saveclientinvoicefile"."clientinvoicefileid";
     ELSE
-        UPDATE dbo."clientinvoicefile" AS t SET "clientinvoiceid" = $2, "filerefid" = $3, "isclientvisible" = coalesce($4, false), "isinvoice" = coalesce($5, false), "isstatement" = coalesce($6, false) WHERE t."clientinvoicefileid" = $1;
+        UPDATE dbo."clientinvoicefile" AS t SET "clientinvoiceid" = $2, "filerefid" = $3, "isclientvisible" = coalesce($4, false), "isinvoice" = coalesce($5, false), "isstatement" = coalesce($6, false), "ispdffile" = coalesce($7, false), "iscsvfile" = coalesce($8, false), "isattachment" = coalesce($9, false) WHERE t."clientinvoicefileid" = $1;
     END IF;
 END $$;
 
@@ -4911,10 +4911,6 @@ $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- DBUserPassword
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
--- DBUserPermission
 -- ----------------------------------------------------------------------------------------------------
 
 -- ----------------------------------------------------------------------------------------------------

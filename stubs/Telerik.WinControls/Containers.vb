@@ -105,6 +105,7 @@ Namespace Telerik.WinControls.UI
 
     Public Class RadButton
         Inherits RadControl
+        Implements IButtonControl
 
         Private ReadOnly _button As New Button With {.Dock = DockStyle.Fill, .UseVisualStyleBackColor = True}
 
@@ -142,7 +143,7 @@ Namespace Telerik.WinControls.UI
 
         Public Overrides Property Text As String
             Get
-                Return _button.Text
+                Return _button?.Text
             End Get
             Set(value As String)
                 _button.Text = value
@@ -151,25 +152,41 @@ Namespace Telerik.WinControls.UI
 
         Public Overrides Property BackColor As Color
             Get
-                Return _button.BackColor
+                Return MyBase.BackColor
             End Get
             Set(value As Color)
                 If value = Color.Transparent OrElse value = Color.Empty Then Exit Property
                 _button.BackColor = value
+                MyBase.BackColor = value
             End Set
         End Property
 
         Public Overrides Property ForeColor As Color
             Get
-                Return _button.ForeColor
+                Return MyBase.ForeColor
             End Get
             Set(value As Color)
                 _button.ForeColor = value
+                MyBase.ForeColor = value
             End Set
         End Property
 
-        Public Sub PerformClick()
+        Public Sub PerformClick() Implements IButtonControl.PerformClick
             _button.PerformClick()
+        End Sub
+
+        ''' <summary>As a form's accept or cancel button, the inner button does the work.</summary>
+        Public Property DialogResult As DialogResult Implements IButtonControl.DialogResult
+            Get
+                Return _button.DialogResult
+            End Get
+            Set(value As DialogResult)
+                _button.DialogResult = value
+            End Set
+        End Property
+
+        Public Sub NotifyDefault(value As Boolean) Implements IButtonControl.NotifyDefault
+            _button.NotifyDefault(value)
         End Sub
 
         Protected Overrides Sub OnGotFocus(e As EventArgs)
@@ -678,19 +695,21 @@ Namespace Telerik.WinControls.UI
 
         Public Overrides Property BackColor As Color
             Get
-                Return NativeTree.BackColor
+                Return MyBase.BackColor
             End Get
             Set(value As Color)
                 NativeTree.BackColor = value
+                MyBase.BackColor = value
             End Set
         End Property
 
         Public Overrides Property ForeColor As Color
             Get
-                Return NativeTree.ForeColor
+                Return MyBase.ForeColor
             End Get
             Set(value As Color)
                 NativeTree.ForeColor = value
+                MyBase.ForeColor = value
             End Set
         End Property
     End Class
@@ -831,19 +850,21 @@ Namespace Telerik.WinControls.UI
 
         Public Overrides Property BackColor As Color
             Get
-                Return _strip.BackColor
+                Return MyBase.BackColor
             End Get
             Set(value As Color)
                 _strip.BackColor = value
+                MyBase.BackColor = value
             End Set
         End Property
 
         Public Overrides Property ForeColor As Color
             Get
-                Return _strip.ForeColor
+                Return MyBase.ForeColor
             End Get
             Set(value As Color)
                 _strip.ForeColor = value
+                MyBase.ForeColor = value
             End Set
         End Property
     End Class

@@ -193,7 +193,7 @@ Namespace Telerik.WinControls.UI
 
         Public Overrides Property Text As String
             Get
-                Return InnerTextBox.Text
+                Return InnerTextBox?.Text
             End Get
             Set(value As String)
                 InnerTextBox.Text = If(value, "")
@@ -212,7 +212,7 @@ Namespace Telerik.WinControls.UI
 
         Public Overrides Property BackColor As Color
             Get
-                Return InnerTextBox.BackColor
+                Return MyBase.BackColor
             End Get
             Set(value As Color)
                 If value = Color.Transparent OrElse value = Color.Empty Then Exit Property
@@ -223,7 +223,7 @@ Namespace Telerik.WinControls.UI
 
         Public Overrides Property ForeColor As Color
             Get
-                Return InnerTextBox.ForeColor
+                Return MyBase.ForeColor
             End Get
             Set(value As Color)
                 InnerTextBox.ForeColor = value

@@ -336,7 +336,7 @@ Namespace Telerik.WinControls.UI
 
         Public Overrides Property Text As String
             Get
-                Return ComboControl.Text
+                Return ComboControl?.Text
             End Get
             Set(value As String)
                 ComboControl.Text = value
@@ -442,11 +442,12 @@ Namespace Telerik.WinControls.UI
         End Sub
     End Class
 
-    ''' <summary>A text label; Orientation.Vertical draws the text turned a quarter.</summary>
+    ''' <summary>A text label; Orientation.Vertical draws the text turned a quarter. Text sits top left unless
+    ''' set (callers only ever move it to TopRight).</summary>
     Public Class RadLabel
         Inherits RadControl
 
-        Public Property TextAlignment As ContentAlignment = ContentAlignment.MiddleLeft
+        Public Property TextAlignment As ContentAlignment = ContentAlignment.TopLeft
         Public Property TextOrientation As Orientation = Orientation.Horizontal
         Public Property TextWrap As Boolean = True
 

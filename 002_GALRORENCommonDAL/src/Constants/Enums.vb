@@ -1039,6 +1039,34 @@ Namespace Constants
             ''' </summary>
             Demo = 3
             Production = 4
+            ''' <summary>
+            ''' Screens name the second instance (TELTANIA/THN) Secondary. Prirolor and the names below
+            ''' it (except Live) are client instances of their own that the screens check for.
+            ''' </summary>
+            Secondary = TELTANIA
+            Prirolor = 5
+            SynevanIC = 6
+            VictorianRTO = 7
+            ''' <summary>The live instance is the production one.</summary>
+            Live = Production
+            GALRORENWarehouse = 8
+            BRIDGE = 9
+            EXC = 10
+            TordaLor = 11
+            CA = 12
+            SalesOrderTransfer = 13
+            DRGUSystem = 14
+            Hampshire = 15
+            DorvoRo = 16
+            PC = 17
+            HAR = 18
+            UKLive = 19
+            HiddenDatabase = 20
+            Consignment = 21
+            TalreVia = 22
+            VELDEVIK = 23
+            QualaNex = 24
+            SG = 25
         End Enum
 
         ''' <summary>

@@ -10,7 +10,14 @@ Module Extensions
   ''' </summary>
   Private Const WM_SETREDRAW = 11
 
-  Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+  Private Declare Function SendMessageA Lib "user32" (ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+
+  ''' <summary>
+  ''' user32 is Windows only; under Mono (no user32) the message is not sent and drawing goes on as usual.
+  ''' </summary>
+  Public Function SendMessage(ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    If Environment.OSVersion.Platform = PlatformID.Win32NT Then Return SendMessageA(hWnd, wMsg, wParam, lParam)
+  End Function
 
   ''' <summary>
   ''' Every SuspendDrawing needs a matching ResumeDrawing, or the control stays unpainted. With

@@ -13,10 +13,10 @@ Namespace Stocktake
     ''' <summary>
     ''' Set to True by any setter that is given a value. No setter here ever resets it to False.
     ''' </summary>
-    Public Property HasSpawnCallValue() As Boolean = False
+    Public Property HasSpawnCallValue() As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
 
     Private _HasVisibleFilterSpawnCallValue As Boolean = False
-    Public Property HasVisibleFilterSpawnCallValue() As Boolean
+    Public Property HasVisibleFilterSpawnCallValue() As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
       Get
         Return _HasVisibleFilterSpawnCallValue
       End Get

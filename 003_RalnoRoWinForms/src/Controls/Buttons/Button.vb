@@ -178,6 +178,8 @@ Namespace Controls.Buttons
 
 
         Private Sub FlushMouseMessages()
+            ' user32 is Windows only; Mono's WinForms keeps its own queue, so there is nothing to flush.
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Exit Sub
             Dim msg As New NativeMessage
             ' PeekMessage returns False once no matching message remains, which ends the loop.
             While PeekMessage(msg, Me.Handle, WM_MOUSEFIRST, WM_MOUSELAST, PM_REMOVE)

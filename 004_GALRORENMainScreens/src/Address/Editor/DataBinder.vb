@@ -131,7 +131,7 @@ f.TownTextBox.Value
       ' every failure shows a message.
       Dim cacheItem = APSV.DataLayer.Address.Delete(_cfg.Fields.AddressID)
       If cacheItem.Success Then Return True
-      If cacheItem.IsNotValidation Then GALROREN.Main.MainForm.LogScreenProcResultError(cacheItem)
+      If cacheItem.IsNotValidation Then My.Forms.MainForm.LogScreenProcResultError(cacheItem)
       MessageBoxHelper.ShowOK(cacheItem.UserErrorMessage())
       Return False
     End Function

@@ -368,7 +368,7 @@ Namespace Asset.Details
         Catch ex As Exception
           _cfg.SetAbortAndClose( ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\Asset\Asset.Details\DataBinder.vb", "Refresh_SalesOrderLine_ByAssetIDGrid" )
         Finally
-          If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError( _cfg )
+          If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError( _cfg )
         End Try
       End With
     End Sub
@@ -451,7 +451,7 @@ Namespace Asset.Details
         Catch ex As Exception
           _cfg.SetAbortAndClose( ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\Asset\Asset.Details\DataBinder.vb", "Refresh_SalesOrderLine_AuditTrailGrid" )
         Finally
-          If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError( _cfg )
+          If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError( _cfg )
         End Try
       End With
     End Sub
@@ -534,7 +534,7 @@ Namespace Asset.Details
         Catch ex As Exception
           _cfg.SetAbortAndClose( ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\Asset\Asset.Details\DataBinder.vb", "Refresh_MovementGrid" )
         Finally
-          If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError( _cfg )
+          If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError( _cfg )
         End Try
       End With
     End Sub
@@ -621,7 +621,7 @@ Namespace Asset.Details
         Catch ex As Exception
           _cfg.SetAbortAndClose( ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\Asset\Asset.Details\DataBinder.vb", "Refresh_AssetStorageGrid" )
         Finally
-          If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError( _cfg )
+          If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError( _cfg )
         End Try
       End With
     End Sub
@@ -659,7 +659,7 @@ Namespace Asset.Details
       Catch ex As Exception
         _cfg.SetAbortAndClose( ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\Asset\Asset.Details\DataBinder.vb", "RefreshTabFilters_SalesOrderLine_AuditTrailTab" )
       Finally
-        If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError( _cfg )
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError( _cfg )
       End Try
     End Sub
     
@@ -686,7 +686,7 @@ Namespace Asset.Details
       Catch ex As Exception
         _cfg.SetAbortAndClose( ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\Asset\Asset.Details\DataBinder.vb", "RefreshTabFilters_MovementTab" )
       Finally
-        If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError( _cfg )
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError( _cfg )
       End Try
     End Sub
     
@@ -713,7 +713,7 @@ Namespace Asset.Details
       Catch ex As Exception
         _cfg.SetAbortAndClose( ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\Asset\Asset.Details\DataBinder.vb", "RefreshTabFilters_AssetStorageTab" )
       Finally
-        If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError( _cfg )
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError( _cfg )
       End Try
     End Sub
     

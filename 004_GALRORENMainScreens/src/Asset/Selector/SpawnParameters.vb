@@ -18,7 +18,7 @@ Public Class SpawnParameters : Implements ISpawnParameters
      ''' <remarks>
      ''' When this is set to a value, HasSpawnCallValue is also marked.
      ''' </remarks>
-     Public Property AssetID As Integer? Implements ISpawnParameters.AssetID
+     Public Property AssetID As Integer?
           Get
                Return _AssetID
           End Get
@@ -41,7 +41,7 @@ Public Class SpawnParameters : Implements ISpawnParameters
      ''' <remarks>
      ''' When this is set to True, HasSpawnCallValue is also marked.
      ''' </remarks>
-     Public Property IsInStock As Boolean? Implements ISpawnParameters.IsInStock
+     Public Property IsInStock As Boolean?
           Get
                Return _IsInStock
           End Get
@@ -62,7 +62,7 @@ Public Class SpawnParameters : Implements ISpawnParameters
      ''' <remarks>
      ''' When this is set to a value, HasSpawnCallValue is also marked.
      ''' </remarks>
-     Public Property LocationID As Integer? Implements ISpawnParameters.LocationID
+     Public Property LocationID As Integer?
           Get
                Return _LocationID
           End Get
@@ -75,7 +75,7 @@ Public Class SpawnParameters : Implements ISpawnParameters
      End Property
 
      Private _Search As String = Nothing
-     Public Property Search As String Implements ISpawnParameters.Search
+     Public Property Search As String
           Get
                Return _Search
           End Get

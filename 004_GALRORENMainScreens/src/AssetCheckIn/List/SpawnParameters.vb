@@ -10,7 +10,7 @@ Namespace AssetCheckIn.List
 		''' <summary>
 		''' This flag is not part of ISpawnParameters. Like HasSpawnCallValue, it starts False.
 		''' </summary>
-		Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+		Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
 	End Class
 

@@ -36,7 +36,7 @@ Namespace AssetPreCheckIn.Editor
       '-----------------------------------------------------------------------------------------------------------------
       Sections(0).AddViewColumn(New ViewColumn With
                                 {
-                                  .Id = Constants.View.HEADER_PANEL,
+                                  .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                                   .BackColor = MAINFORMSV.ApplicationColor,
                                   .ForeColor = MAINFORMSV.ForeColor,
                                   .Padding = New Windows.Forms.Padding(10, 10, 10, 10)
@@ -75,7 +75,7 @@ Namespace AssetPreCheckIn.Editor
       Sections.Add(New ViewSection)
       ' The content section sets no height, so it takes the ViewSection default rather than a
       ' fixed size like the header.
-      Sections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+      Sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
       Sections(1).ViewColumns(0).AddViewRow(New ViewRow With
                                             {
                                               .ViewCells = New List(Of ViewCell) From {
@@ -86,7 +86,7 @@ Namespace AssetPreCheckIn.Editor
                                               }
                                             })
 
-      Return New LayoutPanel(Sections, Nothing) With {.Id = Constants.View.SCREEN_PANEL}
+      Return New LayoutPanel(Sections, Nothing) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
 
 
     End Function

@@ -24,7 +24,7 @@ Namespace AssetPreCheckInItem.Editor
                 If .AssetPreCheckInItemID.HasValue Then
                     Dim cacheItem = APSV.DataLayer.AssetPreCheckInItem.Get(.AssetPreCheckInItemID)
                     If Not cacheItem.Success Then Throw New ScreenDataException(cacheItem)
-                    If Not cacheItem.IsSingleRow Then Throw New ScreenDataException(cacheItem, isSingleRowMessage:=True)
+                    If Not cacheItem.IsSingleRow Then Throw New ScreenDataException(cacheItem, isSingleRowDataError:=True)
                     SCREENDATA.CacheItem = cacheItem
                 Else
                     SCREENDATA.CacheItem = Nothing

@@ -12,7 +12,7 @@ Public Class SpawnParameters
     Private _AssetPreCheckInID As Integer? = Nothing
     Private _AssetPreCheckInItemID As Integer? = Nothing
 
-    Public Property AssetPreCheckInID As Integer? Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.ScreenSpecificParameter01
+    Public Property AssetPreCheckInID As Integer?
         Get
             Return Me._AssetPreCheckInID
         End Get
@@ -23,7 +23,7 @@ Public Class SpawnParameters
             If value.HasValue Then Me.HasSpawnCallValue = True
         End Set
     End Property
-    Public Property AssetPreCheckInItemID As Integer? Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.ScreenSpecificParameter02
+    Public Property AssetPreCheckInItemID As Integer?
         Get
             Return Me._AssetPreCheckInItemID
         End Get

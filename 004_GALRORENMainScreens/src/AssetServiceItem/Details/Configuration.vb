@@ -254,7 +254,7 @@ Public Class Configuration
             End Select
 
             Me.Fields.HeaderPanelSubTitleLabel.Caption = Me.DataBinder.GetScreenSubTitle()
-            Me.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL).ResetScrollbars()
+            Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
 
             Me.CustomMethodResult = _CustomMethods.PostRefresh()
             ' A data exception result aborts. A plain message is only shown, and the refresh goes
@@ -363,7 +363,7 @@ Public Class Configuration
     Friend Sub SelectFirstFilter()
         ' Starting after the collapse button with wrap on, this picks the first tab-stop control
         ' in the expanded filter panel.
-        CType(Me.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL), Control).SelectNextControl(Me.Fields.FilterPanelCollapseButton, True, True, True, True)
+        CType(Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL), Control).SelectNextControl(Me.Fields.FilterPanelCollapseButton, True, True, True, True)
     End Sub
 
     ''' <summary>

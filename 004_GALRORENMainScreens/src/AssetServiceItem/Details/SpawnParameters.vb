@@ -5,8 +5,8 @@ Public Class SpawnParameters
   Public Sub New()
   End Sub
 
-  Public Property HasSpawnCallValue As Boolean = False
-  Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+  Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+  Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
   Private _SalesOrderLineID As Integer? = Nothing
   Public Property SalesOrderLineID As Integer?

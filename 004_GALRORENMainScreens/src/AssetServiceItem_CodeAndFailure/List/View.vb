@@ -31,7 +31,7 @@ Public Class View
         ' Rows are reached by position (ViewRows(0), (1), (2)), so they must stay in the order
         ' they are added here.
         sections(0).AddViewColumn _
-            (New ViewColumn With {.Id = Constants.View.HEADER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+            (New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .Padding = New Padding(10, 10, 10, 10)})
 
         ' Report Info
         sections(0).ViewColumns(0).AddViewRow _
@@ -69,7 +69,7 @@ Public Class View
         ' The expanded filter column starts at 215 px, while the collapsed column added below
         ' starts at 0 px. The screen therefore opens with the filters expanded.
         sections(1).AddViewColumn _
-            (New ViewColumn With {.Id = Constants.View.EXPANDED_FILTER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
+            (New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
         ' Expanded filter panel
         sections(1).ViewColumns(0).AddViewRow _
             (New ViewRow With {.Padding = New Padding(0, 0, 2, 0), .HeightSizeType = SizeType.Absolute, .Height = 41, .ViewCells = New List(Of ViewCell) _
@@ -79,7 +79,7 @@ Public Class View
         ' This is the only row in this column without an absolute height, and it carries the
         ' FILTER_PANEL id.
         sections(1).ViewColumns(0).AddViewRow _
-            (New ViewRow With {.Id = Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell) _
+            (New ViewRow With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell) _
                  From {New ViewCell With {.Control = GetFilterPanel()}}})
 
         sections(1).ViewColumns(0).AddViewRow _
@@ -96,7 +96,7 @@ Public Class View
 
         ' Collapsed filter panel
         sections(1).AddViewColumn _
-            (New ViewColumn With {.Id = Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.Absolute, .Width = 0})
+            (New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.Absolute, .Width = 0})
 
         ' This row holds the 30 px expand button, followed by a filler cell.
         sections(1).ViewColumns(1).AddViewRow _
@@ -112,7 +112,7 @@ Public Class View
         ' The content column is the third column added, which is why it is reached as
         ' ViewColumns(2) below. Adding another column before it would shift that index.
         sections(1).AddViewColumn _
-            (New ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+            (New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
         ' The grid panel is added as the "Grid" tab that Initialise selects. The tab dock itself
         ' is then placed in the content row.
@@ -123,7 +123,7 @@ Public Class View
                  From {New ViewCell With {.Control = _cfg.Fields.Tabs.TabDock}}
              })
 
-        Return New LayoutPanel(sections, Nothing) With {.Id = Constants.View.SCREEN_PANEL}
+        Return New LayoutPanel(sections, Nothing) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
     End Function
 
     ''' <summary>

@@ -343,7 +343,7 @@ Public Class DataBinder
       ' Without an item ID there is no screen data, and the bound fields keep their cleared
       ' values.
       If .AssetServiceItemID.HasValue Then
-        Dim cacheItem As CacheItem = APSV.DataLayer.AssetServiceItem.Get(.AssetServiceItemID)
+        Dim cacheItem As GALROREN.Common.DAL.Framework.CacheItem = APSV.DataLayer.AssetServiceItem.Get(.AssetServiceItemID)
         If Not cacheItem.Success Then
           Throw New ScreenDataException(cacheItem, False, False)
         End If

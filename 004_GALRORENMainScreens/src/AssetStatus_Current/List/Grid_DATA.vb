@@ -165,9 +165,9 @@ Public Class SpawnParameters
 
 
     ' specify whether a value (or not) is specified to setting the corresponding searchbase property ON SPAWN CALL
-    Public Property HasSpawnCallValue As Boolean
+    Public Property HasSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
 
-    Public Property HasVisibleFilterSpawnCallValue As Boolean
+    Public Property HasVisibleFilterSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
 End Class
 

@@ -118,7 +118,7 @@ Namespace Asset_MissingStockLocationID.List
                 SetAbortAndClose(e)
             Finally
                 ' Runs on success as well, so it reports only when an abort was set.
-                If IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(Me)
+                If IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me)
             End Try
         End Sub
 

@@ -36,7 +36,7 @@ Public Class View
         ' Sections, columns and rows are all reached by index further down, so the order of the
         ' Add calls decides what sections(0), ViewColumns(1) or ViewRows(2) refer to. Inserting an
         ' element earlier shifts every later index.
-        sections(0).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+        sections(0).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
         sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 32})
         ' The title is the only percent cell in this row, so it takes the width left beside the
         ' user info label.
@@ -53,33 +53,33 @@ Public Class View
         sections.Add(New Layout.Views.ViewSection())
 
         'Filters Panel
-        sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.AutoSize, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
+        sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.AutoSize, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
         ' The expanded filter column starts at 215 wide, while the collapsed column below starts
         ' at 0. This first row holds the filter caption and a 30 wide collapse button.
         sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.Padding = New Padding(0, 0, 2, 0), .HeightSizeType = SizeType.AutoSize, .Height = 41, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelExpandedFilterLabel}, New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelCollapseButton, .WidthSizeType = SizeType.AutoSize, .Width = 30}}})
         ' This is the only row in the column without a fixed height. It holds the whole stack of
         ' filter controls from GetFilterPanel.
-        sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.Id = Constants.View.FILTER_PANEL, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = GetFilterPanel()}}})
+        sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = GetFilterPanel()}}})
         ' Row for the filter validation label, placed between the filters and the action buttons.
         sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 22, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.Filter_ValidationLabel}}})
         ' The empty 10 wide cell is the gap between the Clear and Filter buttons.
         sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.Padding = New Padding(5, 0, 10, 0), .HeightSizeType = SizeType.AutoSize, .Height = 39, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelClearButton}, New Layout.Views.ViewCell() With {.WidthSizeType = SizeType.AutoSize, .Width = 10}, New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelFilterButton}}})
 
         'Collapsed Filters Panel
-        sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.AutoSize, .Width = 0})
+        sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.AutoSize, .Width = 0})
         ' Same 41 height as the expanded header row, so the expand and collapse buttons line up
         ' when the panels are switched.
         sections(1).ViewColumns(1).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 41, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelExpandButton, .WidthSizeType = SizeType.AutoSize, .Width = 30}, New Layout.Views.ViewCell()}})
         sections(1).ViewColumns(1).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 100, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelCollapsedFilterLabel, .WidthSizeType = SizeType.AutoSize, .Width = 36}}})
 
-        sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = Constants.View.CONTENT_PANEL})
+        sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
         ' The tab has to be registered before its TabDock is placed in the cell below.
         _cfg.Fields.Tabs.AddTabToTabDock("Grid", GetGridPanel)
         sections(1).ViewColumns(2).AddViewRow(New Layout.Views.ViewRow With {.ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.Tabs.TabDock}}})
 
         'Create Screen
-        Return New Layout.Panels.LayoutPanel(sections) With {.Id = Constants.View.SCREEN_PANEL}
+        Return New Layout.Panels.LayoutPanel(sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
 
     End Function
 

@@ -2,9 +2,9 @@ Namespace Asset_Query.Editor
     Public Class SpawnParameters
         Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
 
-        Public Property HasSpawnCallValue As Boolean = False
+        Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
 
-        Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+        Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
         Private _AssetID As Integer? = Nothing
         Public Property AssetID As Integer?

@@ -36,7 +36,7 @@ Namespace Asset_StocktakeSimple.Selector
         ''' Sets the spawn parameters to Nothing first, so a screen opened without parameters starts
         ''' with no asset or location filter.
         ''' </summary>
-        Public Sub New(configuration As GALROREN.Common.Configuration)
+        Public Sub New(configuration As Configuration)
 
 #Region "CONSTRUCTOR - SPAWN PARAMS"
             'Spawn Fields
@@ -164,7 +164,7 @@ Namespace Asset_StocktakeSimple.Selector
 
             'Does it Exist in Cache Table,
             'If Not, we know it Has been Therefore Removed
-            If GALROREN.Common.DAL.Silos.Asset_StocktakeSimpleSearch.CacheExists(CacheItem.CacheItemID) = False _
+            If APSV.DataLayer.Asset_StocktakeSimpleSearch.CacheExists(CacheItem.CacheItemID) = False _
             Or CacheItem.ExpiryDateTime <= DateTime.Now Then
                 ' Drop the stale reference so later calls return False at the first check and do
                 ' not query the cache table again.

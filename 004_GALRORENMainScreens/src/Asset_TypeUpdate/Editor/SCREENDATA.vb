@@ -10,8 +10,8 @@ Namespace Asset_TypeUpdate.Editor
 	''' </summary>
 	Module SCREENDATA
 
-		Public Property CacheItem As CacheItem
-		Public Property NewAssetTypeIDComboBox_CACHEITEM As CacheItem
+		Public Property CacheItem As GALROREN.Common.DAL.Framework.CacheItem
+		Public Property NewAssetTypeIDComboBox_CACHEITEM As GALROREN.Common.DAL.Framework.CacheItem
 
 		Public Function IsValid() As Boolean
 

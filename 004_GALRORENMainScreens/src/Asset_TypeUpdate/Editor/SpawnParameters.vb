@@ -25,7 +25,7 @@ Namespace Asset_TypeUpdate.Editor
             End Set
         End Property
 
-        Public Property HasVisibleFilterSpawnCallValue() As Boolean
+        Public Property HasVisibleFilterSpawnCallValue() As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
             Get
                 Return _HasVisibleFilterSpawnCallValue
             End Get

@@ -69,8 +69,8 @@ Namespace Client.List
 
     Public Class SpawnParameters
         Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
-        Public Property HasSpawnCallValue As Boolean = False
-        Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+        Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+        Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
     End Class
 

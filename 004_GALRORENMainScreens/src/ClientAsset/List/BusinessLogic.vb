@@ -92,7 +92,7 @@ Namespace ClientAsset.List
             Finally
 
                 'screen critical error handler
-                If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 
             End Try
 
@@ -245,7 +245,7 @@ Namespace ClientAsset.List
             Finally
 
                 'screen critical error handler
-                If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 
             End Try
 
@@ -287,7 +287,7 @@ Namespace ClientAsset.List
             Finally
 
                 'screen critical error handler
-                If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 
             End Try
 
@@ -328,7 +328,7 @@ Namespace ClientAsset.List
             Finally
 
                 'screen critical error handler
-                If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 
             End Try
 

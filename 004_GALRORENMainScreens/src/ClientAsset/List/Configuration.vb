@@ -131,7 +131,7 @@ Namespace ClientAsset.List
 
       Finally
         ' Either catch sets the abort flag, and the error is reported once from here.
-        If CBool(IsAbortAndClose) Then GALROREN.Main.MainForm.ScreenCriticalError(Me)
+        If CBool(IsAbortAndClose) Then My.Forms.MainForm.ScreenCriticalError(Me)
       End Try
     End Sub
 
@@ -228,7 +228,7 @@ Namespace ClientAsset.List
 
       Finally
         ' The critical error is reported only when IsNotValidation holds.
-        If CBool(IsAbortAndClose) AndAlso IsNotValidation Then GALROREN.Main.MainForm.ScreenCriticalError(Me)
+        If CBool(IsAbortAndClose) AndAlso IsNotValidation Then My.Forms.MainForm.ScreenCriticalError(Me)
       End Try
     End Sub
 
@@ -435,7 +435,7 @@ Namespace ClientAsset.List
           _cfg.SetAbortAndClose(ex)
 
         Finally
-          If CBool(_cfg.IsAbortAndClose) Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+          If CBool(_cfg.IsAbortAndClose) Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
       End With
     End Sub

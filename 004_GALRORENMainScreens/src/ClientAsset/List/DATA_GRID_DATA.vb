@@ -79,7 +79,7 @@ Namespace ClientAsset.List
 
         Public Property HasSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
 
-        Public Property HasVisibleFilterSpawnCallValue As Boolean
+        Public Property HasVisibleFilterSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
         ''' <summary>
         ''' Both flags start False, meaning the screen was opened without spawn-call values.

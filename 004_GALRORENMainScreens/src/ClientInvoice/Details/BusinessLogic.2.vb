@@ -221,7 +221,7 @@ Namespace ClientInvoice.Details
                 row.Value(Fields.ClientInvoiceQueryGrid_Columns.COLUMN_ISVALID) = ClientInvoiceQueryGrid_RowIsValid(row)
             End If
 
-            ClientInvoiceQuery_RefreshControlPermissions(Constants.UserInteractionType.NotSpecified,
+            ClientInvoiceQuery_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.NotSpecified,
                                                     _cfg.Fields.ClientInvoiceQueryGrid.Name)
 
         End Sub
@@ -233,7 +233,7 @@ Namespace ClientInvoice.Details
                 row.Value(Fields.ClientInvoiceDebitLineGrid_Columns.COLUMN_ISVALID) = ClientInvoiceDebitLineGrid_RowIsValid(row)
             End If
 
-            ClientInvoiceDebitLine_RefreshControlPermissions(Constants.UserInteractionType.NotSpecified,
+            ClientInvoiceDebitLine_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.NotSpecified,
                                                     _cfg.Fields.ClientInvoiceDebitLineGrid.Name)
 
         End Sub
@@ -245,7 +245,7 @@ Namespace ClientInvoice.Details
                 row.Value(Fields.ClientInvoiceCreditLineGrid_Columns.COLUMN_ISVALID) = ClientInvoiceCreditLineGrid_RowIsValid(row)
             End If
 
-            ClientInvoiceCreditLine_RefreshControlPermissions(Constants.UserInteractionType.NotSpecified,
+            ClientInvoiceCreditLine_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.NotSpecified,
                                                     _cfg.Fields.ClientInvoiceCreditLineGrid.Name)
 
         End Sub
@@ -257,7 +257,7 @@ Namespace ClientInvoice.Details
                 row.Value(Fields.ClientInvoiceFileGrid_Columns.COLUMN_ISVALID) = ClientInvoiceFileGrid_RowIsValid(row)
             End If
 
-            ClientInvoiceFile_RefreshControlPermissions(Constants.UserInteractionType.NotSpecified,
+            ClientInvoiceFile_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.NotSpecified,
                                                     _cfg.Fields.ClientInvoiceFileGrid.Name)
 
         End Sub

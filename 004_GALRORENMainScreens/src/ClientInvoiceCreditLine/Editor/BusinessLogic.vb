@@ -89,7 +89,7 @@ Public Class BusinessLogic
         Finally
             ' Any exception caught above sets abort-and-close, and the main form then reports a
             ' critical screen error.
-            If _cfg.IsAbortAndClose Then GALROREN.Main.mainform.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
 
     End Sub
@@ -141,7 +141,7 @@ Public Class BusinessLogic
             _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceCreditLine\ClientInvoiceCreditLine.Editor\BusinessLogic.vb", "ClientInvoiceID_TextChanged")
 
         Finally
-            If _cfg.IsAbortAndClose Then GALROREN.Main.mainform.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
     End Sub
 
@@ -174,7 +174,7 @@ Public Class BusinessLogic
             _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceCreditLine\ClientInvoiceCreditLine.Editor\BusinessLogic.vb", "DebitCreditInvoiceLineTypeIDComboBox_SelectedValueChanged")
 
         Finally
-            If _cfg.IsAbortAndClose Then GALROREN.Main.mainform.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
     End Sub
 
@@ -196,7 +196,7 @@ Public Class BusinessLogic
             _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceCreditLine\ClientInvoiceCreditLine.Editor\BusinessLogic.vb", "DescriptionTextBox_TextChanged")
 
         Finally
-            If _cfg.IsAbortAndClose Then GALROREN.Main.mainform.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
     End Sub
 
@@ -217,7 +217,7 @@ Public Class BusinessLogic
             _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceCreditLine\ClientInvoiceCreditLine.Editor\BusinessLogic.vb", "ItemPriceTextBox_TextChanged")
 
         Finally
-            If _cfg.IsAbortAndClose Then GALROREN.Main.mainform.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
     End Sub
 
@@ -238,7 +238,7 @@ Public Class BusinessLogic
             _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceCreditLine\ClientInvoiceCreditLine.Editor\BusinessLogic.vb", "ItemQtyTextBox_TextChanged")
 
         Finally
-            If _cfg.IsAbortAndClose Then GALROREN.Main.mainform.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
     End Sub
 
@@ -259,7 +259,7 @@ Public Class BusinessLogic
             _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceCreditLine\ClientInvoiceCreditLine.Editor\BusinessLogic.vb", "NCRRefTextBox_TextChanged")
 
         Finally
-            If _cfg.IsAbortAndClose Then GALROREN.Main.mainform.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
     End Sub
 
@@ -283,7 +283,7 @@ Public Class BusinessLogic
             _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceCreditLine\ClientInvoiceCreditLine.Editor\BusinessLogic.vb", "IsNCRRefReq_TextChanged")
 
         Finally
-            If _cfg.IsAbortAndClose Then GALROREN.Main.mainform.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
     End Sub
 
@@ -304,7 +304,7 @@ Public Class BusinessLogic
             _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceCreditLine\ClientInvoiceCreditLine.Editor\BusinessLogic.vb", "RelatedClientInvoiceSummaryLineIDComboBox_SelectedValueChanged")
 
         Finally
-            If _cfg.IsAbortAndClose Then GALROREN.Main.mainform.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
     End Sub
 
@@ -453,7 +453,7 @@ Public Class BusinessLogic
             _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceCreditLine\ClientInvoiceCreditLine.Editor\BusinessLogic.vb", "RefreshState")
 
         Finally
-            If _cfg.IsAbortAndClose Then GALROREN.Main.mainform.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
         End Try
     End Sub
 

@@ -32,7 +32,7 @@ Namespace ClientInvoiceCreditLine.Editor
       With _cfg.Fields
         If .ClientInvoiceCreditLineID.HasValue Then
 
-          Dim cacheItemClientInvoiceCreditLine As CacheItem = APSV.DataLayer.ClientInvoiceCreditLine.Get(.ClientInvoiceCreditLineID)
+          Dim cacheItemClientInvoiceCreditLine As GALROREN.Common.DAL.Framework.CacheItem = APSV.DataLayer.ClientInvoiceCreditLine.Get(.ClientInvoiceCreditLineID)
           If Not cacheItemClientInvoiceCreditLine.Success Then Throw New ScreenDataException(cacheItemClientInvoiceCreditLine, False, False)
           If Not cacheItemClientInvoiceCreditLine.IsSingleRow Then Throw New ScreenDataException(cacheItemClientInvoiceCreditLine, True, False)
 

@@ -143,7 +143,7 @@ Namespace ClientInvoiceDebitLine.Editor
             Finally
                 ' Any abort raised while building the screen classes is reported as a critical
                 ' screen error.
-                If IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(Me)
+                If IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me)
             End Try
 
         End Sub
@@ -210,7 +210,7 @@ Namespace ClientInvoiceDebitLine.Editor
                 SelectInitialControl()
 
                 'Update menu count
-                If APSV.IsRefreshMenuCount Then GALROREN.Main.MainForm.RefreshMenuItems()
+                If APSV.IsRefreshMenuCount Then My.Forms.MainForm.RefreshMenuItems()
 
             Catch ex As ScreenDataException
                 SetAbortAndClose(ex,
@@ -227,7 +227,7 @@ Namespace ClientInvoiceDebitLine.Editor
 
                 ' Validation aborts are not escalated; only other failures go to the critical
                 ' error handler.
-                If IsAbortAndClose AndAlso IsNotValidation Then GALROREN.Main.MainForm.ScreenCriticalError(Me)
+                If IsAbortAndClose AndAlso IsNotValidation Then My.Forms.MainForm.ScreenCriticalError(Me)
 
             End Try
         End Sub

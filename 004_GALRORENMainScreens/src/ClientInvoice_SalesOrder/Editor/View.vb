@@ -26,7 +26,7 @@ Namespace ClientInvoice_SalesOrder.Editor
             sections.Add(New ViewSection With {.HeightSizeType = SizeType.Absolute, .Height = 88})
 
             ' Add 1st Column - This is the Header
-            sections(0).AddViewColumn(New ViewColumn With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+            sections(0).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
             ' Header fits its 88 high section: two 32 rows plus 10 top and 10 bottom padding is
             ' 84.
             sections(0).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 32})
@@ -40,13 +40,13 @@ Namespace ClientInvoice_SalesOrder.Editor
             sections.Add(New ViewSection)
 
             ' Add 1st Column - This is the Form
-            sections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+            sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
             ' GetMainPanel builds a new panel on each CreateScreen call.
             sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = GetMainPanel(), .Padding = New Padding(5, 0, 5, 0)}}})
 
             ' The returned panel carries SCREEN_PANEL as its Id, with HEADER_PANEL and
             ' CONTENT_PANEL on its columns.
-            Return New Panels.LayoutPanel(ViewSections:=sections) With {.Id = Constants.View.SCREEN_PANEL}
+            Return New Panels.LayoutPanel(ViewSections:=sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
 
 #End Region
 

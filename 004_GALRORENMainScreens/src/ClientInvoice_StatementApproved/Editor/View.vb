@@ -26,7 +26,7 @@ Namespace ClientInvoice_StatementApproved.Editor
                         .HeightSizeType = SizeType.Absolute,
                         .Height = 88}}
             sections(0).AddViewColumn(New Layout.Views.ViewColumn With {
-                                                     .Id = Constants.View.HEADER_PANEL,
+                                                     .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                                                      .BackColor = MAINFORMSV.ApplicationColor,
                                                      .ForeColor = MAINFORMSV.ForeColor,
                                                      .Padding = New Padding(10, 10, 10, 10)})
@@ -47,7 +47,7 @@ Namespace ClientInvoice_StatementApproved.Editor
 
             ' Unlike the header, the content section is given no fixed height.
             sections.Add(New Layout.Views.ViewSection())
-            sections(1).AddViewColumn(New Layout.Views.ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+            sections(1).AddViewColumn(New Layout.Views.ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
             ' The row holds one cell: the main panel, with 5 pixels of padding on the left and
             ' right.
             sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {
@@ -56,7 +56,7 @@ Namespace ClientInvoice_StatementApproved.Editor
                                                               .Control = GetMainPanel(),
                                                               .Padding = New Padding(5, 0, 5, 0)}}})
 
-            Return New Layout.Panels.LayoutPanel(sections) With {.Id = Constants.View.SCREEN_PANEL}
+            Return New Layout.Panels.LayoutPanel(sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
 
         End Function
 

@@ -41,7 +41,7 @@ Public Class DataBinder
             If .ClientPriceID IsNot Nothing Then
                 ' Both a failed call and a result that is not exactly one row abort the screen.
                 ' The second ScreenDataException flag marks the row-count case.
-                Dim screenItem As CacheItem = APSV.DataLayer.ClientPrice.Get(.ClientPriceID)
+                Dim screenItem As GALROREN.Common.DAL.Framework.CacheItem = APSV.DataLayer.ClientPrice.Get(.ClientPriceID)
                 If Not screenItem.Success Then Throw New ScreenDataException(screenItem, False, False)
                 If Not screenItem.IsSingleRow Then Throw New ScreenDataException(screenItem, True, False)
                 SCREENDATA.CacheItem = screenItem

@@ -222,7 +222,7 @@ Namespace ClientPrice.Editor
                     ' Only failures that are not validation failures are logged, but the user sees
                     ' the message either way.
                     If pr.IsNotValidation Then
-                        Global.GALROREN.Main.MainForm.LogScreenProcResultError(pr, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientPrice\ClientPrice.Editor\DataBinder.vb", "Main_Save")
+                        My.Forms.MainForm.LogScreenProcResultError(pr, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientPrice\ClientPrice.Editor\DataBinder.vb", "Main_Save")
                     End If
                     RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
                 End If
@@ -242,7 +242,7 @@ Namespace ClientPrice.Editor
                 Return True
             Else
                 If pr.IsNotValidation Then
-                    Global.GALROREN.Main.MainForm.LogScreenProcResultError(pr, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientPrice\ClientPrice.Editor\DataBinder.vb", "Delete")
+                    My.Forms.MainForm.LogScreenProcResultError(pr, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientPrice\ClientPrice.Editor\DataBinder.vb", "Delete")
                 End If
                 RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
                 Return False

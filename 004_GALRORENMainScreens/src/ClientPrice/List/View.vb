@@ -34,7 +34,7 @@ Public Class View
         ' The header rows add up to 32 + 32 + 29 = 93 px, plus 10 px padding top and bottom, so
         ' 113 px must fit in 118; raise this height if a row is added.
         data.Add(New ViewSection() With {.HeightSizeType = SizeType.Absolute, .Height = 118})
-        data(0).AddViewColumn(New ViewColumn With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+        data(0).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
         data(0).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 32})
         ' The title takes whatever width is left after the 300 px user info cell beside it.
         data(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell() With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
@@ -53,7 +53,7 @@ Public Class View
         data.Add(New ViewSection)
         ' The expanded and collapsed filter columns sit side by side; their Ids are what identify
         ' them in the layout.
-        data(1).AddViewColumn(New ViewColumn() With {.Id = Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
+        data(1).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
 
         ' The 30 px collapse button matches the 30 px expand button in the collapsed column.
         data(1).ViewColumns(0).AddViewRow(New ViewRow() With {.Padding = New Padding(0, 0, 2, 0), .HeightSizeType = SizeType.Absolute, .Height = 41,
@@ -61,7 +61,7 @@ Public Class View
                                                               {New ViewCell() With {.Control = _cfg.Fields.FilterPanelExpandedFilterLabel},
                                                               New ViewCell() With {.Control = _cfg.Fields.FilterPanelCollapseButton, .WidthSizeType = SizeType.Absolute, .Width = 30}}})
         ' Unlike the rows around it, this row sets no height.
-        data(1).ViewColumns(0).AddViewRow(New ViewRow() With {.Id = Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell) From {New ViewCell() With {.Control = GetFilterPanel()}}})
+        data(1).ViewColumns(0).AddViewRow(New ViewRow() With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell) From {New ViewCell() With {.Control = GetFilterPanel()}}})
         data(1).ViewColumns(0).AddViewRow(New ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 22, .ViewCells = New List(Of ViewCell) From {New ViewCell() With {.Control = _cfg.Fields.Filter_ValidationLabel}}})
         ' The 10 px empty cell is the gap between Clear and Filter.
         data(1).ViewColumns(0).AddViewRow(New ViewRow() With {.Padding = New Padding(5, 0, 10, 0), .HeightSizeType = SizeType.Absolute, .Height = 39,
@@ -72,7 +72,7 @@ Public Class View
 
         ' Width 0 means this column takes no space when the screen first opens, so only the
         ' expanded filter shows.
-        data(1).AddViewColumn(New ViewColumn() With {.Id = Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor,
+        data(1).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor,
                                                      .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.Absolute, .Width = 0})
 
         data(1).ViewColumns(1).AddViewRow(New ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 41,
@@ -86,7 +86,7 @@ Public Class View
                                           New ViewCell() With {.Control = _cfg.Fields.FilterPanelCollapsedFilterLabel, .WidthSizeType = SizeType.Absolute, .Width = 36}}})
 
         ' No width is set, unlike the two filter columns.
-        data(1).AddViewColumn(New ViewColumn() With {.Id = Constants.View.CONTENT_PANEL})
+        data(1).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
         ' The tab name "Grid" is what Initialise selects; GetGridPanel builds the grid panel at
         ' this point.
@@ -95,7 +95,7 @@ Public Class View
         data(1).ViewColumns(2).AddViewRow(New ViewRow() With {.ViewCells = {New ViewCell() With {.Control = _cfg.Fields.Tabs.TabDock}}.ToList})
 
         ' SCREEN_PANEL identifies the whole screen's layout.
-        Return New LayoutPanel(data) With {.Id = Constants.View.SCREEN_PANEL}
+        Return New LayoutPanel(data) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
 
     End Function
 

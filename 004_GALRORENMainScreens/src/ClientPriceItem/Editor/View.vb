@@ -34,7 +34,7 @@ Public Class View
         ' The 88 high header holds two 32 high rows plus 10 top and 10 bottom padding: 32 + 32 +
         ' 20 = 84, leaving 4 to spare. A third row would exceed 88 unless the height is raised.
         sections(0).AddViewColumn(New Layout.Views.ViewColumn With {
-                                  .Id = Constants.View.HEADER_PANEL,
+                                  .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                                   .BackColor = MAINFORMSV.ApplicationColor,
                                   .ForeColor = MAINFORMSV.ForeColor,
                                   .Padding = New Padding(10, 10, 10, 10)
@@ -64,7 +64,7 @@ Public Class View
         sections.Add(New Layout.Views.ViewSection)
         ' Unlike the header, the content section sets no height, so its size is left to the
         ' ViewSection defaults.
-        sections(1).AddViewColumn(New Layout.Views.ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+        sections(1).AddViewColumn(New Layout.Views.ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
         sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow With {
                                               .ViewCells = New List(Of Layout.Views.ViewCell) From
                                                            {
@@ -76,7 +76,7 @@ Public Class View
                                               })
 
 
-        Return New Layout.Panels.LayoutPanel(sections) With {.Id = Constants.View.SCREEN_PANEL}
+        Return New Layout.Panels.LayoutPanel(sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
 
     End Function
 

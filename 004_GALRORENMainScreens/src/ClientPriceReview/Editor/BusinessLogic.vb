@@ -103,7 +103,7 @@ Public Class BusinessLogic
             Dim fld As Fields = _cfg.Fields
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.ChangeFocus)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.ChangeFocus)
         Catch oEx As Common.Structures.ScreenDataException
             _cfg.SetAbortAndClose(oEx, oEx.Message, oEx.ParameterText, oEx.UserErrorMessage)
         Catch ex As Exception
@@ -120,7 +120,7 @@ Public Class BusinessLogic
             Dim fld As Fields = _cfg.Fields
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.ChangeFocus)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.ChangeFocus)
         Catch oEx As Common.Structures.ScreenDataException
             _cfg.SetAbortAndClose(oEx, oEx.Message, oEx.ParameterText, oEx.UserErrorMessage)
         Catch ex As Exception
@@ -137,7 +137,7 @@ Public Class BusinessLogic
             Dim fld As Fields = _cfg.Fields
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.ChangeFocus)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.ChangeFocus)
         Catch oEx As Common.Structures.ScreenDataException
             _cfg.SetAbortAndClose(oEx, oEx.Message, oEx.ParameterText, oEx.UserErrorMessage)
         Catch ex As Exception
@@ -154,7 +154,7 @@ Public Class BusinessLogic
             Dim fld As Fields = _cfg.Fields
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.ChangeFocus)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.ChangeFocus)
         Catch oEx As Common.Structures.ScreenDataException
             _cfg.SetAbortAndClose(oEx, oEx.Message, oEx.ParameterText, oEx.UserErrorMessage)
         Catch ex As Exception
@@ -171,7 +171,7 @@ Public Class BusinessLogic
             Dim fld As Fields = _cfg.Fields
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.ChangeFocus)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.ChangeFocus)
         Catch oEx As Common.Structures.ScreenDataException
             _cfg.SetAbortAndClose(oEx, oEx.Message, oEx.ParameterText, oEx.UserErrorMessage)
         Catch ex As Exception
@@ -187,7 +187,7 @@ Public Class BusinessLogic
     ''' dirty and Main_IsValid passes, and Blanked otherwise. Cancel stays ReadWrite even with no
     ''' changes.
     ''' </summary>
-    Public Sub Main_RefreshControlPermissions(ByVal userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+    Public Sub Main_RefreshControlPermissions(ByVal userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
         Dim fld As Fields = _cfg.Fields
         Dim changed As Boolean = _cfg.DataBinder.IsDirty
         Dim valid As Boolean = True

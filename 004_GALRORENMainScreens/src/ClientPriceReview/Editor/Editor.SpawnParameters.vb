@@ -3,11 +3,11 @@ Public Class SpawnParameters
     Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
 
     'These properties define whether spawn parameters have been passed to this screen by their corisponding ID's
-    Public Property HasSpawnCallValue As Boolean = False
+    Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
     ''' <summary>
     ''' Neither setter in this class changes this flag.
     ''' </summary>
-    Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+    Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
     'These spawn parameters may be set with a parent id value for relationship filtering.
     Private _ClientID As Integer? = Nothing

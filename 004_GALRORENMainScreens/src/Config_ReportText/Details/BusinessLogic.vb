@@ -294,7 +294,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Main_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -327,7 +327,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Main_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -358,7 +358,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Main_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -389,7 +389,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Main_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -422,7 +422,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Disposal_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Disposal_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -453,7 +453,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Disposal_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Disposal_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -485,7 +485,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Triage_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Triage_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -516,7 +516,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Triage_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Triage_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -547,7 +547,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Triage_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Triage_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -578,7 +578,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Triage_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Triage_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -610,7 +610,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				ForeignAsset_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				ForeignAsset_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -641,7 +641,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				ForeignAsset_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				ForeignAsset_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -672,7 +672,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				ForeignAsset_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				ForeignAsset_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -704,7 +704,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Repatriation_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Repatriation_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -735,7 +735,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Repatriation_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Repatriation_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -766,7 +766,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Repatriation_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Repatriation_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -797,7 +797,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Repatriation_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Repatriation_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -828,7 +828,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				Repatriation_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				Repatriation_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -860,7 +860,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				DestructionCertificate_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				DestructionCertificate_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -891,7 +891,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				DestructionCertificate_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				DestructionCertificate_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -922,7 +922,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				InvoiceAndStatement_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				InvoiceAndStatement_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -953,7 +953,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				InvoiceAndStatement_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				InvoiceAndStatement_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -984,7 +984,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				InvoiceAndStatement_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				InvoiceAndStatement_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -1017,7 +1017,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				InvoiceAndStatement_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				InvoiceAndStatement_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -1048,7 +1048,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				InvoiceAndStatement_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				InvoiceAndStatement_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -1079,7 +1079,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				InvoiceAndStatement_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				InvoiceAndStatement_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -1110,7 +1110,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				InvoiceAndStatement_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				InvoiceAndStatement_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -1141,7 +1141,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				InvoiceAndStatement_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				InvoiceAndStatement_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -1174,7 +1174,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				ByBoxErrorEmailAddresses_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				ByBoxErrorEmailAddresses_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -1205,7 +1205,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				ByBoxErrorEmailAddresses_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				ByBoxErrorEmailAddresses_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -1236,7 +1236,7 @@ Namespace Config_ReportText.Details
 				_cfg.DataBinder.IsDirty = True
 
 				'refresh to enable save button if changes were made
-				ByBoxErrorEmailAddresses_RefreshControlPermissions(Constants.UserInteractionType.Standard)
+				ByBoxErrorEmailAddresses_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Standard)
 
 			Catch ex As Common.Structures.ScreenDataException
 
@@ -1260,7 +1260,7 @@ Namespace Config_ReportText.Details
 		''' locks or unlocks everything outside this tab. It is called after every Main edit and by
 		''' CancelButton_Click. The interaction type and grid name are not read.
 		''' </summary>
-		Public Sub Main_RefreshControlPermissions(ByVal userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+		Public Sub Main_RefreshControlPermissions(ByVal userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
 
 			With _cfg.Fields
 
@@ -1331,7 +1331,7 @@ Namespace Config_ReportText.Details
 		''' Same flow as Main_RefreshControlPermissions, but for Disposal and with no validity
 		''' check. isValid stays True, so the save button follows IsDirty alone.
 		''' </summary>
-		Public Sub Disposal_RefreshControlPermissions(ByVal userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+		Public Sub Disposal_RefreshControlPermissions(ByVal userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
 
 			With _cfg.Fields
 
@@ -1386,7 +1386,7 @@ Namespace Config_ReportText.Details
 		''' <summary>
 		''' Same flow for Triage. isValid stays True, so the save button follows IsDirty alone.
 		''' </summary>
-		Public Sub Triage_RefreshControlPermissions(ByVal userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+		Public Sub Triage_RefreshControlPermissions(ByVal userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
 
 			With _cfg.Fields
 
@@ -1440,7 +1440,7 @@ Namespace Config_ReportText.Details
 		''' Same flow for ForeignAsset. isValid stays True, so the save button follows IsDirty
 		''' alone.
 		''' </summary>
-		Public Sub ForeignAsset_RefreshControlPermissions(ByVal userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+		Public Sub ForeignAsset_RefreshControlPermissions(ByVal userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
 
 			With _cfg.Fields
 
@@ -1494,7 +1494,7 @@ Namespace Config_ReportText.Details
 		''' Same flow for Repatriation. isValid stays True, so the save button follows IsDirty
 		''' alone.
 		''' </summary>
-		Public Sub Repatriation_RefreshControlPermissions(ByVal userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+		Public Sub Repatriation_RefreshControlPermissions(ByVal userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
 
 			With _cfg.Fields
 
@@ -1548,7 +1548,7 @@ Namespace Config_ReportText.Details
 		''' Same flow for DestructionCertificate. isValid stays True, so the save button follows
 		''' IsDirty alone.
 		''' </summary>
-		Public Sub DestructionCertificate_RefreshControlPermissions(ByVal userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+		Public Sub DestructionCertificate_RefreshControlPermissions(ByVal userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
 
 			With _cfg.Fields
 
@@ -1602,7 +1602,7 @@ Namespace Config_ReportText.Details
 		''' Same flow for InvoiceAndStatement. isValid stays True, so the save button follows
 		''' IsDirty alone.
 		''' </summary>
-		Public Sub InvoiceAndStatement_RefreshControlPermissions(ByVal userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+		Public Sub InvoiceAndStatement_RefreshControlPermissions(ByVal userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
 
 			With _cfg.Fields
 
@@ -1656,7 +1656,7 @@ Namespace Config_ReportText.Details
 		''' Same flow for ByBoxErrorEmailAddresses. isValid stays True, so the save button follows
 		''' IsDirty alone.
 		''' </summary>
-		Public Sub ByBoxErrorEmailAddresses_RefreshControlPermissions(ByVal userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+		Public Sub ByBoxErrorEmailAddresses_RefreshControlPermissions(ByVal userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
 
 			With _cfg.Fields
 
@@ -2247,7 +2247,7 @@ Namespace Config_ReportText.Details
 				' Main's refresh is used whichever tab is open, because in add state RefreshState
 				' hides every tab but Main. It unlocks only if Main's refresh saw the dirty flag
 				' set earlier. That holds when the edits were made on the Main tab.
-				Main_RefreshControlPermissions(Constants.UserInteractionType.ExtendedWithEsc)
+				Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.ExtendedWithEsc)
 				MainForm.CloseScreen(_cfg)
 
 			Else

@@ -88,7 +88,7 @@ Namespace Contact.Editor
             End Set
         End Property
 
-        Public Property HasVisibleFilterSpawnCallValue As Boolean
+        Public Property HasVisibleFilterSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
             Get
                 Return _HasVisibleFilterSpawnCallValue
             End Get

@@ -29,7 +29,7 @@ Public Class View
         ' The header has two 32-pixel rows plus 10 pixels of padding top and bottom. That is 84 of
         ' the 88 pixels, so taller rows or more padding will overflow the section.
         With sections(0)
-            .AddViewColumn(New ViewColumn() With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+            .AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
             .ViewColumns(0).AddViewRow(New ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 32})
             .ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell() With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
             .ViewColumns(0).AddViewRow(New ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 32})
@@ -42,11 +42,11 @@ Public Class View
         With sections(1)
             ' Nothing here sets a height, so this section is not tied to a fixed size the way the
             ' header is.
-            .AddViewColumn(New ViewColumn() With {.Id = Constants.View.CONTENT_PANEL})
+            .AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
             .ViewColumns(0).AddViewRow(New ViewRow With {.ViewCells = New List(Of ViewCell) From {New ViewCell() With {.Control = GetMainPanel(), .Padding = New Padding(5, 0, 5, 0)}}})
         End With
 
-        Return New LayoutPanel(sections) With {.Id = Constants.View.SCREEN_PANEL}
+        Return New LayoutPanel(sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
     End Function
 
     ''' <summary>

@@ -33,7 +33,7 @@ Namespace ConveyorTestHarness.Details
 			Dim sections As New List(Of ViewSection) From {
 			   New ViewSection() With {.HeightSizeType = SizeType.Absolute, .Height = 118}
 		   }
-			sections(0).AddViewColumn(New ViewColumn() With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+			sections(0).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
 			' Rows are reached by position, so ViewRows(n) means the nth AddViewRow call on this
 			' column. Inserting a row earlier shifts every later index below it.
 			sections(0).ViewColumns(0).AddViewRow(New ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 32})
@@ -66,7 +66,7 @@ Namespace ConveyorTestHarness.Details
 			' This second section has no sizing set, and it is reached as sections(1), so it must
 			' stay the second section added.
 			sections.Add(New ViewSection())
-			sections(1).AddViewColumn(New ViewColumn() With {.Id = Constants.View.CONTENT_PANEL})
+			sections(1).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 			' These keys are the names the tabs are found by, as in Initialise. Each panel builder
 			' places controls from _cfg.Fields, and a WinForms control can have only one parent,
 			' so every field must go into exactly one cell across the screen.
@@ -79,7 +79,7 @@ Namespace ConveyorTestHarness.Details
 			sections(1).ViewColumns(0).AddViewRow(New ViewRow() With {.ViewCells = New List(Of ViewCell) From {New ViewCell() With {.Control = _cfg.Fields.Tabs.TabDock}}})
 
 			Return New LayoutPanel(sections, Nothing) With {
-				.Id = Constants.View.SCREEN_PANEL
+				.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL
 			}
 		End Function
 

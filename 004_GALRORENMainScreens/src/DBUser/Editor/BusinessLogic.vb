@@ -158,7 +158,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -186,7 +186,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -214,7 +214,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -242,7 +242,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -270,7 +270,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -298,7 +298,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -326,7 +326,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -354,7 +354,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -382,7 +382,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
                     ' An image change also refreshes state, so the Clear button follows whether an
                     ' image is present.
                     RefreshState()
@@ -413,7 +413,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -441,7 +441,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -514,7 +514,7 @@ Namespace DBUser.Editor
                     ' sees the edit.
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
                     ' The role decides whether the client box is read-only, so state is recomputed
                     ' after every role change.
                     RefreshState()
@@ -577,7 +577,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -605,7 +605,7 @@ Namespace DBUser.Editor
 
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified)
 
                 End With
 
@@ -628,7 +628,7 @@ Namespace DBUser.Editor
 #End Region
 
 
-        Public Sub Main_RefreshControlPermissions(userInteractionType As Constants.UserInteractionType, Optional gridName As String = Nothing)
+        Public Sub Main_RefreshControlPermissions(userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional gridName As String = Nothing)
             With _cfg.Fields
 
                 ' Save is enabled only when there are unsaved changes and every required field

@@ -29,7 +29,7 @@ Public Class Configuration
 
     Friend ReadOnly Property Screen
         Get
-            Return ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL, Nothing)
+            Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing)
         End Get
     End Property
 
@@ -203,7 +203,7 @@ Public Class Configuration
                     ' The grid refresh can set the abort flag without throwing, so the permission
                     ' refresh is skipped in that case.
                     If IsAbortAndClose Then Exit Sub
-                    _businessLogic.Grid_RefreshControlPermissions(Constants.UserInteractionType.Programmatic, Nothing)
+                    _businessLogic.Grid_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Programmatic, Nothing)
 
             End Select
 
@@ -224,7 +224,7 @@ Public Class Configuration
             ' reapplies the grid permissions before the main form reports the critical error.
             If IsAbortAndClose AndAlso IsNotValidation Then
                 DataBinder.IsDirty = False
-                BusinessLogic.Grid_RefreshControlPermissions(Constants.UserInteractionType.Programmatic, Nothing)
+                BusinessLogic.Grid_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Programmatic, Nothing)
                 MainForm.ScreenCriticalError(Me)
             End If
         End Try
@@ -285,7 +285,7 @@ Public Class Configuration
     End Sub
 
     Friend Sub SelectFirstFilter()
-        Dim pnl = ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL, Nothing)
+        Dim pnl = ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing)
         ' Starts the search at the collapse button, so focus moves to the first tab stop after it
         ' and wraps if needed.
         pnl.SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
@@ -294,7 +294,7 @@ Public Class Configuration
     Friend Sub SetContentPanelVisibility(ByVal isVisible As Boolean)
 
         With Fields
-            Dim filterPanel = RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+            Dim filterPanel = RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
             ' When the content panel is not found, the collapse button permission is left
             ' unchanged.
             If filterPanel IsNot Nothing Then

@@ -3,7 +3,7 @@ Namespace DBUserRoleSecurity.Editor
        Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
 
        Public Overloads Property HasSpawnCallValue As Boolean = False
-       Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+       Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
        Private _UserRoleSecurityID As Integer? = Nothing
 

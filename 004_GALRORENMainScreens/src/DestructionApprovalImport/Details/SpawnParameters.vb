@@ -19,7 +19,7 @@ Namespace DestructionApprovalImport.Details
         Public Property HasSpawnCallValue As Boolean Implements ISpawnParameters.HasSpawnCallValue
         Public Property HasVisibleFilterSpawnCallValue As Boolean Implements ISpawnParameters.HasVisibleFilterSpawnCallValue
 
-        Public Property ClientID As Integer? Implements ISpawnParameters.ClientID
+        Public Property ClientID As Integer?
             Get
                 Return _ClientID
             End Get

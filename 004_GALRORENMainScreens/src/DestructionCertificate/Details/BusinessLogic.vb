@@ -114,7 +114,7 @@ Namespace DestructionCertificate.Details
       Finally
         ' Either catch marks the screen for abort, and this then hands it to the main form's
         ' critical error handling.
-        If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 
@@ -125,13 +125,13 @@ Namespace DestructionCertificate.Details
         ' Every text change marks the record dirty, including one that restores the original
         ' value.
         _cfg.DataBinder.IsDirty = True
-        Main_RefreshControlPermissions(Constants.UserInteractionType.Edit)
+        Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Edit)
       Catch ex As Common.Structures.ScreenDataException
         _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DestructionCertificate\DestructionCertificate.Details\BusinessLogic.vb", "WeightTextBox_TextChanged")
       Catch ex As Exception
         _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DestructionCertificate\DestructionCertificate.Details\BusinessLogic.vb", "WeightTextBox_TextChanged")
       Finally
-        If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 
@@ -140,7 +140,7 @@ Namespace DestructionCertificate.Details
     ''' buttons while edits are unsaved, and save and cancel are shown or hidden by dirty state and
     ''' whether the record exists.
     ''' </summary>
-    Public Sub Main_RefreshControlPermissions(userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+    Public Sub Main_RefreshControlPermissions(userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
       Static lastIsModal As Boolean
       Dim screenFields = _cfg.Fields
       Dim recordDirty = _cfg.DataBinder.IsDirty
@@ -257,7 +257,7 @@ Namespace DestructionCertificate.Details
       Catch ex As Exception
         _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DestructionCertificate\DestructionCertificate.Details\BusinessLogic.vb", "RefreshState")
       Finally
-        If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 
@@ -277,7 +277,7 @@ Namespace DestructionCertificate.Details
         ' Dirty is cleared and permissions refreshed before the screen closes. That releases the
         ' main form's modal hold and re-enables the other windows and menus.
         _cfg.DataBinder.IsDirty = False
-        Main_RefreshControlPermissions(Constants.UserInteractionType.Clear)
+        Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Clear)
 
         MainForm.CloseScreen(_cfg)
       Else

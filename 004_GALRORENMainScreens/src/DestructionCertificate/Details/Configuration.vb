@@ -47,7 +47,7 @@ Public Class Configuration
         Get
             Return ScreenWindow _
                    .ScreenPanel _
-                   .FindPanelById(Constants.View.CONTENT_PANEL)
+                   .FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
         End Get
     End Property
 

@@ -51,7 +51,7 @@ Namespace DispatchOrder.Details
             ' This is checked in Finally, so the critical-error screen appears whether the abort
             ' flag was set by this handler's catch or was already set.
             If _cfg.IsAbortAndClose Then
-                GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                My.Forms.MainForm.ScreenCriticalError(_cfg)
             End If
         End Try
     End Sub
@@ -72,7 +72,7 @@ Namespace DispatchOrder.Details
             _cfg.SetAbortAndClose(ex)
         Finally
             If _cfg.IsAbortAndClose Then
-                GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                My.Forms.MainForm.ScreenCriticalError(_cfg)
             End If
         End Try
     End Sub
@@ -92,7 +92,7 @@ Namespace DispatchOrder.Details
             _cfg.SetAbortAndClose(ex)
         Finally
             If _cfg.IsAbortAndClose Then
-                GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                My.Forms.MainForm.ScreenCriticalError(_cfg)
             End If
         End Try
     End Sub
@@ -134,7 +134,7 @@ Namespace DispatchOrder.Details
             _cfg.SetAbortAndClose(ex)
         Finally
             If _cfg.IsAbortAndClose Then
-                GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                My.Forms.MainForm.ScreenCriticalError(_cfg)
             End If
         End Try
     End Sub
@@ -169,7 +169,7 @@ Namespace DispatchOrder.Details
             _cfg.SetAbortAndClose(ex)
         Finally
             If _cfg.IsAbortAndClose Then
-                GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                My.Forms.MainForm.ScreenCriticalError(_cfg)
             End If
         End Try
     End Sub
@@ -190,7 +190,7 @@ Namespace DispatchOrder.Details
             _cfg.SetAbortAndClose(ex)
         Finally
             If _cfg.IsAbortAndClose Then
-                GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                My.Forms.MainForm.ScreenCriticalError(_cfg)
             End If
         End Try
     End Sub
@@ -210,7 +210,7 @@ Namespace DispatchOrder.Details
             _cfg.SetAbortAndClose(ex)
         Finally
             If _cfg.IsAbortAndClose Then
-                GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                My.Forms.MainForm.ScreenCriticalError(_cfg)
             End If
         End Try
     End Sub
@@ -230,7 +230,7 @@ Namespace DispatchOrder.Details
             _cfg.SetAbortAndClose(ex)
         Finally
             If _cfg.IsAbortAndClose Then
-                GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                My.Forms.MainForm.ScreenCriticalError(_cfg)
             End If
         End Try
     End Sub
@@ -250,7 +250,7 @@ Namespace DispatchOrder.Details
             _cfg.SetAbortAndClose(ex)
         Finally
             If _cfg.IsAbortAndClose Then
-                GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                My.Forms.MainForm.ScreenCriticalError(_cfg)
             End If
         End Try
     End Sub
@@ -278,7 +278,7 @@ Namespace DispatchOrder.Details
             _cfg.SetAbortAndClose(ex)
         Finally
             If _cfg.IsAbortAndClose Then
-                GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                My.Forms.MainForm.ScreenCriticalError(_cfg)
             End If
         End Try
     End Sub

@@ -222,7 +222,7 @@ Namespace DispatchOrder.List
 
                 ' Runs after either catch has set the abort flag, so any exception in a key
                 ' handler ends with the screen closed as a critical error.
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -482,7 +482,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -637,7 +637,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -680,7 +680,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -723,7 +723,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -775,7 +775,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -825,7 +825,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -867,7 +867,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -910,7 +910,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -953,7 +953,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -998,7 +998,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -1041,7 +1041,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -1084,7 +1084,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -1129,7 +1129,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -1172,7 +1172,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 
@@ -1356,7 +1356,7 @@ Namespace DispatchOrder.List
 
             Finally
 
-                If Me._cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me._cfg)
+                If Me._cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me._cfg)
 
             End Try
 

@@ -38,7 +38,7 @@ Public Class View
                    .Height = 118
                  })
     sections(0).AddViewColumn(New ViewColumn() With {
-                                .Id = Constants.View.HEADER_PANEL,
+                                .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                                 .BackColor = MAINFORMSV.ApplicationColor,
                                 .ForeColor = MAINFORMSV.ForeColor,
                                 .Padding = New Windows.Forms.Padding(10, 10, 10, 10)
@@ -98,7 +98,7 @@ Public Class View
     ' Fixed 215 px width with 5 px left and 10 px bottom padding. The collapsed column beside it
     ' starts at 0 px, so this is the only filter column visible at first.
     sections(1).AddViewColumn(New ViewColumn() With {
-                            .Id = Constants.View.EXPANDED_FILTER_PANEL,
+                            .Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL,
                             .BackColor = MAINFORMSV.ApplicationColor,
                             .ForeColor = MAINFORMSV.ForeColor,
                             .WidthSizeType = SizeType.Absolute,
@@ -125,7 +125,7 @@ Public Class View
     ' This is the only row in the column with no fixed height. The other three rows take 41 + 22 +
     ' 39 = 102 px between them, and this row holds the whole filter stack from GetFilterPanel.
     sections(1).ViewColumns(0).AddViewRow(New ViewRow With {
-                                            .Id = Constants.View.FILTER_PANEL,
+                                            .Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL,
                                             .ViewCells = New List(Of ViewCell) From {
                                               New ViewCell With {
                                                 .Control = GetFilterPanel()
@@ -166,7 +166,7 @@ Public Class View
 
     'Filter Panel (Collapsed)
     sections(1).AddViewColumn(New ViewColumn() With {
-                            .Id = Constants.View.COLLAPSED_FILTER_PANEL,
+                            .Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL,
                             .BackColor = MAINFORMSV.ApplicationColor,
                             .ForeColor = MAINFORMSV.ForeColor,
                             .Padding = New Windows.Forms.Padding(5, 0, 2, 10),
@@ -203,7 +203,7 @@ Public Class View
 
     'Content Panel
     sections(1).AddViewColumn(New ViewColumn() With {
-                            .Id = Constants.View.CONTENT_PANEL
+                            .Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL
                             })
     ' The grid tab is registered under "Grid" here, before the tab dock is placed in the content
     ' column below. Initialise selects it by this same name, so rename both together.
@@ -221,7 +221,7 @@ Public Class View
 
     'Screen
     Dim pnlScreenMain As New LayoutPanel(sections) With {
-                        .Id = Constants.View.SCREEN_PANEL
+                        .Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL
                     }
     ' The returned panel carries the SCREEN_PANEL id and holds both sections in the order they
     ' were added.

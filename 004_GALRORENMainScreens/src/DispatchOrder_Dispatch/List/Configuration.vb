@@ -53,7 +53,7 @@ Public Class Configuration
 
     Friend ReadOnly Property Screen As Object
         Get
-            Return ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL, Nothing)
+            Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing)
         End Get
     End Property
 
@@ -208,7 +208,7 @@ Public Class Configuration
                     If IsAbortAndClose Then Return
             End Select
 
-            ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
+            ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
 
             ' Refresh Ribbon & Buttons state
             _businessLogic.RefreshState()
@@ -296,14 +296,14 @@ Public Class Configuration
     End Sub
 
     Friend Sub SelectFirstFilter()
-        ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL, Nothing).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+        ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
     End Sub
 
     Friend Sub SetContentPanelVisibility(ByVal isVisible As Boolean)
         Dim panel As LayoutPanel
 
         With Fields
-            panel = App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+            panel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 
             ' If the content panel is not docked, neither visibility nor the collapse permission
             ' changes.

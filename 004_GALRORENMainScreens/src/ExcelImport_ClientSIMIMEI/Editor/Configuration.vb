@@ -255,7 +255,7 @@ Namespace ExcelImport_ClientSIMIMEI.Editor
                     _businessLogic.PostInitialise_Action()
                 End If
 
-                _businessLogic.Main_RefreshControlPermissions()
+                _businessLogic.Main_RefreshControlPermissions(UserInteractionType.Screen)
 
                 ' The subtitle is the client name, which stays Nothing when no ClientID was
                 ' supplied.

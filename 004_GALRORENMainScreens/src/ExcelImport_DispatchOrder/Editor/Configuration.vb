@@ -168,7 +168,7 @@ Public Class Configuration
 
       SelectInitialControl()
 
-      If Helpers.APSV.IsRefreshMenuCount = True Then MainForm.RefreshMenuItems()
+      If GALROREN.Common.Helpers.APSV.IsRefreshMenuCount = True Then MainForm.RefreshMenuItems()
 
     Catch ex As GALROREN.Common.Structures.ScreenDataException
       SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
@@ -304,7 +304,7 @@ Public Class DataBinder
     With _cfg.Fields
 
       If .DispatchOrderID IsNot Nothing Then
-        Dim loadedItem As GALROREN.Common.DAL.Framework.CacheItem = Helpers.APSV.DataLayer.DispatchOrder.Get(.DispatchOrderID)
+        Dim loadedItem As GALROREN.Common.DAL.Framework.CacheItem = GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrder.Get(.DispatchOrderID)
 
         ' A failed load and a result that is not exactly one row both throw, and the two cases
         ' differ only in the second argument.
@@ -430,7 +430,7 @@ Friend Module SCREENDATA
 
     ' Or evaluates both operands. This is only safe because CacheItem was already checked for
     ' Nothing. An unknown or expired entry is dropped here as a side effect.
-    If Not Helpers.APSV.DataLayer.DispatchOrder.CacheExists(CacheItem.CacheItemID) _
+    If Not GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrder.CacheExists(CacheItem.CacheItemID) _
     Or CacheItem.ExpiryDateTime <= Date.Now Then
       CacheItem = Nothing
       Return False

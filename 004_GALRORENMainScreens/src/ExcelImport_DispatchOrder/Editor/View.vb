@@ -49,7 +49,7 @@ Namespace ExcelImport_DispatchOrder.Editor
 
       'HEADER PANEL - COLUMN 1
       sections(0).AddViewColumn(New ViewColumn With {
-                                  .Id = Constants.View.HEADER_PANEL,
+                                  .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                                   .BackColor = MAINFORMSV.ApplicationColor,
                                   .ForeColor = MAINFORMSV.ForeColor,
                                   .Padding = New Padding(10, 10, 10, 10)})
@@ -89,7 +89,7 @@ Namespace ExcelImport_DispatchOrder.Editor
       sections.Add(New ViewSection())
 
       sections(1).AddViewColumn(New ViewColumn With {
-                                  .Id = Constants.View.CONTENT_PANEL
+                                  .Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL
                                   })
 
       'CONTENT PANEL - COLUMN 1
@@ -105,7 +105,7 @@ Namespace ExcelImport_DispatchOrder.Editor
 
       ' Create the Layout
       Return New LayoutPanel(sections) With {
-        .Id = Constants.View.SCREEN_PANEL
+        .Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL
       }
     End Function
 

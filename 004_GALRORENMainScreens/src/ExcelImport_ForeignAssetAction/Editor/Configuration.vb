@@ -172,7 +172,7 @@ Namespace ExcelImport_ForeignAssetAction.Editor
         BusinessLogic.RefreshState()
         SelectInitialControl()
 
-        If GALROREN.Common.Helpers.APSV.IsRefreshMenuCount Then GALROREN.Main.MainForm.RefreshMenuItems()
+        If GALROREN.Common.Helpers.APSV.IsRefreshMenuCount Then My.Forms.MainForm.RefreshMenuItems()
 
       Catch sde As Common.Structures.ScreenDataException
         SetAbortAndClose(sde)

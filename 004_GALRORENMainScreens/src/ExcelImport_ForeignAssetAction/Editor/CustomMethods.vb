@@ -61,7 +61,7 @@ Namespace ExcelImport_ForeignAssetAction.Editor
       UpdateProgress("")
 
       Dim inputFilePath As String = MainFormHelpers.ShowOpenFileDialog("Please select a Foreign Assets Action Text file to import",
-                                                                       filter:="Excel Workbook (*.xlsx)|*.xlsx")
+                                                                       extensionList:="Excel Workbook (*.xlsx)|*.xlsx")
 
       'INPUT FILE NOT SELECTED
       If String.IsNullOrEmpty(inputFilePath) Then
@@ -74,7 +74,7 @@ Namespace ExcelImport_ForeignAssetAction.Editor
       ' ADD COLUMNS TO FILE
 
       Dim fileModel As New ImportFileModel(inputFilePath,
-                                           importOnRowNo:=1)
+                                           headerRowNo:=1)
 
       fileModel.AddColumn("RowNo",
                            Nothing,

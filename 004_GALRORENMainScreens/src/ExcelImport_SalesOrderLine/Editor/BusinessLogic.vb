@@ -103,7 +103,7 @@ Public Class BusinessLogic
   ''' Both flags start True, so here Save's modal permission always ends NotSet. The parameters are
   ''' not read in this method.
   ''' </summary>
-  Public Sub [Main_RefreshControlPermissions]([userInteractionType] As Constants.UserInteractionType, Optional [gridName] As String = Nothing)
+  Public Sub [Main_RefreshControlPermissions]([userInteractionType] As RalnoRo.WinForms.Constants.UserInteractionType, Optional [gridName] As String = Nothing)
 
     With _cfg.Fields
 

@@ -263,7 +263,7 @@ Namespace ExcelImport_SalesOrderLine.Editor
 
         ' APPLY PERMISSIONS BASED ON CONTROL CHANGED
         '-------------------------------------------------------------------------------------------------------------------------------------------------------
-        _businessLogic.[Main_RefreshControlPermissions](Constants.UserInteractionType.None)
+        _businessLogic.[Main_RefreshControlPermissions](RalnoRo.WinForms.Constants.UserInteractionType.None)
         '-------------------------------------------------------------------------------------------------------------------------------------------------------
         [Fields].HeaderPanelSubTitleLabel.Caption = DataBinder.GetScreenSubTitle()
 

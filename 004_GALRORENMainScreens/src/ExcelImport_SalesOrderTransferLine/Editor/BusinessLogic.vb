@@ -62,7 +62,7 @@ Namespace ExcelImport_SalesOrderTransferLine.Editor
       Finally
         ' Any exception above sets the abort flag, and the screen is then reported as a critical
         ' error rather than left half-updated.
-        If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 
@@ -110,7 +110,7 @@ Namespace ExcelImport_SalesOrderTransferLine.Editor
       Catch exc As Exception
         _cfg.SetAbortAndClose(exc)
       Finally
-        If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 

@@ -125,7 +125,7 @@ Namespace ExcelImport_SalesOrderTransferLine.Editor
         SetAbortAndClose(exc)
       Finally
         If IsAbortAndClose Then
-          GALROREN.Main.MainForm.ScreenCriticalError(Me)
+          My.Forms.MainForm.ScreenCriticalError(Me)
         End If
       End Try
     End Sub
@@ -192,7 +192,7 @@ Namespace ExcelImport_SalesOrderTransferLine.Editor
         SelectInitialControl()
 
         If APSV.IsRefreshMenuCount Then
-          GALROREN.Main.MainForm.RefreshMenuItems()
+          My.Forms.MainForm.RefreshMenuItems()
         End If
 
       Catch appDataExc As GALROREN.Common.Structures.ScreenDataException
@@ -202,7 +202,7 @@ Namespace ExcelImport_SalesOrderTransferLine.Editor
       Finally
         ' A failure is reported as critical only when IsNotValidation is set.
         If IsAbortAndClose AndAlso IsNotValidation Then
-          GALROREN.Main.MainForm.ScreenCriticalError(Me)
+          My.Forms.MainForm.ScreenCriticalError(Me)
         End If
       End Try
 

@@ -61,7 +61,7 @@ Namespace ExcelImport_ServiceContractItem.Editor
 			End Try
 		End Sub
 
-		Public Sub Main_RefreshControlPermissions(userInteractionType As Constants.UserInteractionType, Optional gridName As String = Nothing)
+		Public Sub Main_RefreshControlPermissions(userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional gridName As String = Nothing)
 			' Both flags are fixed at True, so Save always gets Write as its modal permission and
 			' Cancel does too.
 			With _cfg.Fields

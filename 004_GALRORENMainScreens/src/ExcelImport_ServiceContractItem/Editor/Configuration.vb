@@ -227,7 +227,7 @@ Namespace ExcelImport_ServiceContractItem.Editor
 				SelectInitialControl()
 
 				If Common.Helpers.APSV.IsRefreshMenuCount Then
-					GALROREN.Main.MainForm.RefreshMenuItems()
+					My.Forms.MainForm.RefreshMenuItems()
 				End If
 			Catch sdex As Common.Structures.ScreenDataException
 				SetAbortAndClose(sdex, sdex.Message, sdex.ParameterText, sdex.UserErrorMessage, , "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ExcelImport_ServiceContractItem\ExcelImport_ServiceContractItem.Editor\Configuration.vb", MethodInfo.GetCurrentMethod().Name)

@@ -64,7 +64,7 @@ Namespace ExcelImport_UndoDispatchApproval.Editor
             Catch ex As Exception
                 _cfg.SetAbortAndClose(ex)
             Finally
-                If _cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
             End Try
 
         End Sub
@@ -125,7 +125,7 @@ Namespace ExcelImport_UndoDispatchApproval.Editor
             Catch ex As Exception
                 _cfg.SetAbortAndClose(ex)
             Finally
-                If _cfg.IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
             End Try
 
         End Sub

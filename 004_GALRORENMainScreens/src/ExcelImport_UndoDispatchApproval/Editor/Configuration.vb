@@ -112,7 +112,7 @@ Namespace ExcelImport_UndoDispatchApproval.Editor
             Catch ex As Exception
                 SetAbortAndClose(ex)
             Finally
-                If IsAbortAndClose Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me)
+                If IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me)
             End Try
 
         End Sub
@@ -186,7 +186,7 @@ Namespace ExcelImport_UndoDispatchApproval.Editor
             Catch ex As Exception
                 SetAbortAndClose(ex)
             Finally
-                If IsAbortAndClose AndAlso IsNotValidation Then Global.GALROREN.Main.MainForm.ScreenCriticalError(Me)
+                If IsAbortAndClose AndAlso IsNotValidation Then My.Forms.MainForm.ScreenCriticalError(Me)
             End Try
 
         End Sub

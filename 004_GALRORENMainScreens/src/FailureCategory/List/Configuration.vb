@@ -28,7 +28,7 @@ Namespace FailureCategory.List
 #Region " Control Fields "
         Friend ReadOnly Property Screen
             Get
-                Return MyBase.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL)
+                Return MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
             End Get
         End Property
 
@@ -179,7 +179,7 @@ Namespace FailureCategory.List
                         End If
                 End Select
 
-                MyBase.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL).ResetScrollbars()
+                MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
                 _businessLogic.RefreshState()
 
                 SelectInitialControl()
@@ -260,7 +260,7 @@ Namespace FailureCategory.List
         End Sub
 
         Friend Sub SelectFirstFilter()
-            Dim FilterPanel As WinForms.Base.ModalAbstractControl = MyBase.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL)
+            Dim FilterPanel As WinForms.Base.ModalAbstractControl = MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL)
             FilterPanel.SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
         End Sub
 
@@ -269,7 +269,7 @@ Namespace FailureCategory.List
         ''' </summary>
         Friend Sub SetContentPanelVisibility(ByVal isVisible As Boolean)
             With Fields
-                Dim contentParentPanel As Layout.Panels.LayoutPanel = Base.App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+                Dim contentParentPanel As Layout.Panels.LayoutPanel = Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
                 If contentParentPanel IsNot Nothing Then
                     ' The collapse button follows visibility. It is denied while content is
                     ' hidden, so the filter panel cannot be collapsed over an empty screen.

@@ -24,7 +24,7 @@ Public Class SpawnParameters
     ''' <summary>
     ''' Not part of ISpawnParameters, so callers must hold this concrete type to reach it.
     ''' </summary>
-    Public Property HasVisibleFilterSpawnCallValue As Boolean
+    Public Property HasVisibleFilterSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
         Get
             Return _HasVisibleFilterSpawnCallValue
         End Get

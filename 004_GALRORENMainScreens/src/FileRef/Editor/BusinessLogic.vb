@@ -92,7 +92,7 @@ Namespace FileRef.Editor
                 _cfg.SetAbortAndClose(ex)
             Finally
                 If _cfg.IsAbortAndClose Then
-                    GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                    My.Forms.MainForm.ScreenCriticalError(_cfg)
                 End If
             End Try
 
@@ -126,7 +126,7 @@ Namespace FileRef.Editor
                 _cfg.SetAbortAndClose(ex)
             Finally
                 If _cfg.IsAbortAndClose Then
-                    GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                    My.Forms.MainForm.ScreenCriticalError(_cfg)
                 End If
             End Try
 
@@ -248,7 +248,7 @@ Namespace FileRef.Editor
                 _cfg.SetAbortAndClose(ex)
             Finally
                 If _cfg.IsAbortAndClose Then
-                    GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+                    My.Forms.MainForm.ScreenCriticalError(_cfg)
                 End If
             End Try
 

@@ -151,7 +151,7 @@ Namespace FileRef.Editor
                     SetAbortAndClose(ex)
                 Finally
                     If IsAbortAndClose Then
-                        GALROREN.Main.MainForm.ScreenCriticalError(Me)
+                        My.Forms.MainForm.ScreenCriticalError(Me)
                     End If
                 End Try
 
@@ -247,7 +247,7 @@ Namespace FileRef.Editor
             Finally
                 ' A critical error is reported only when IsNotValidation also holds.
                 If IsAbortAndClose AndAlso IsNotValidation Then
-                    GALROREN.Main.MainForm.ScreenCriticalError(Me)
+                    My.Forms.MainForm.ScreenCriticalError(Me)
                 End If
             End Try
         End Sub

@@ -53,8 +53,8 @@ End Module
     Public Class SpawnParameters
         Implements Interfaces.ISpawnParameters
 
-        Public Property HasSpawnCallValue As Boolean = False
-        Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+        Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+        Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
         Private _AssetModelID As Integer? = Nothing
         Public Property AssetModelID As Integer?

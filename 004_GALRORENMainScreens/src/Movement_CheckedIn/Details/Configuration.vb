@@ -50,7 +50,7 @@ Namespace Movement_CheckedIn.Details
 
     Friend ReadOnly Property Screen As Object
       Get
-        Return ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL, Nothing)
+        Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing)
       End Get
     End Property
 
@@ -207,7 +207,7 @@ Namespace Movement_CheckedIn.Details
 
         End Select
 
-        ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
+        ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
 
         _businessLogic.RefreshState()
         SelectInitialControl()
@@ -318,7 +318,7 @@ Namespace Movement_CheckedIn.Details
     ''' it.
     ''' </summary>
     Friend Sub SelectFirstFilter()
-      CType(ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL, Nothing), Control).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+      CType(ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing), Control).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
     End Sub
 
     ''' <summary>
@@ -329,7 +329,7 @@ Namespace Movement_CheckedIn.Details
 
       With Fields
 
-        Dim panel As Layout.Panels.LayoutPanel = Base.App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+        Dim panel As Layout.Panels.LayoutPanel = Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
         If panel IsNot Nothing Then
           panel.Visible = isVisible
           If isVisible Then

@@ -35,7 +35,7 @@ Namespace PickList.Details
             ' 118 leaves 5 to spare. Taller rows need this height raised to match.
             s.Add(New ViewSection With {.HeightSizeType = Windows.Forms.SizeType.Absolute, .Height = 118})
             s(0).AddViewColumn(
-                New ViewColumn With {.Id = Constants.View.HEADER_PANEL,
+                New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                                      .BackColor = MAINFORMSV.ApplicationColor,
                                      .ForeColor = MAINFORMSV.ForeColor,
                                      .Padding = New Windows.Forms.Padding(10, 10, 10, 10)})
@@ -77,7 +77,7 @@ Namespace PickList.Details
 
             s.Add(New ViewSection)
             s(1).AddViewColumn(
-                New ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+                New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
             ' These tab names are the keys used to select a tab. "Main" is relied on by
             ' Initialise.
@@ -92,7 +92,7 @@ Namespace PickList.Details
                     .ViewCells = New List(Of ViewCell) From {
                         New ViewCell With {.Control = _cfg.Fields.Tabs.TabDock}}})
 
-            Return New LayoutPanel(s) With {.Id = Constants.View.SCREEN_PANEL}
+            Return New LayoutPanel(s) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
         End Function
 
         ''' <summary>

@@ -14,6 +14,6 @@ Namespace PickList.List
 
         Public Property HasSpawnCallValue As Boolean Implements ISpawnParameters.HasSpawnCallValue
 
-        Public Property HasVisibleFilterSpawnCallValue As Boolean
+        Public Property HasVisibleFilterSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
     End Class
 End Namespace

@@ -71,7 +71,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
@@ -87,7 +87,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
@@ -103,7 +103,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
@@ -119,7 +119,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
@@ -135,7 +135,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
@@ -151,7 +151,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
@@ -167,7 +167,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
@@ -183,7 +183,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
@@ -199,7 +199,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
@@ -215,7 +215,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
@@ -231,7 +231,7 @@ Public Class BusinessLogic
             f = Nothing
 
             _cfg.DataBinder.IsDirty = True
-            Main_RefreshControlPermissions(Constants.UserInteractionType.Leave)
+            Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Leave)
         Catch ex As ScreenDataException
             _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception

@@ -128,7 +128,7 @@ Namespace RepatAssetAction.Details
 				SetAbortAndClose(ex)
 			Finally
 				' Both catch paths end here with a critical-error report for the screen.
-				If IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(Me)
+				If IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(Me)
 			End Try
 
 		End Sub
@@ -278,7 +278,7 @@ Namespace RepatAssetAction.Details
 				SelectInitialControl()
 				_businessLogic.ApplyTabCount()
 
-				If GALROREN.Common.Helpers.APSV.IsRefreshMenuCount Then GALROREN.Main.MainForm.RefreshMenuItems()
+				If GALROREN.Common.Helpers.APSV.IsRefreshMenuCount Then My.Forms.MainForm.RefreshMenuItems()
 
 				Fields.Tabs.ResumeDrawing()
 
@@ -293,7 +293,7 @@ Namespace RepatAssetAction.Details
 				If IsAbortAndClose AndAlso IsNotValidation Then
 					DataBinder.IsDirty = False
 					BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Other)
-					GALROREN.Main.MainForm.ScreenCriticalError(Me)
+					My.Forms.MainForm.ScreenCriticalError(Me)
 				End If
 
 			End Try

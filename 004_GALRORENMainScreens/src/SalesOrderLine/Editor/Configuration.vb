@@ -121,7 +121,7 @@ Namespace SalesOrderLine.Editor
                 ' Raised only when one of the Catch blocks above flagged an abort. An
                 ' access-denied exit skips this whole block.
                 If IsAbortAndClose Then
-                    Main.MainForm.ScreenCriticalError(Me)
+                    My.Forms.MainForm.ScreenCriticalError(Me)
                 End If
             End Try
 
@@ -216,7 +216,7 @@ Namespace SalesOrderLine.Editor
                 SelectInitialControl()
 
                 If APSV.IsRefreshMenuCount Then
-                    Main.MainForm.RefreshMenuItems()
+                    My.Forms.MainForm.RefreshMenuItems()
                 End If
 
             Catch e As ScreenDataException
@@ -226,7 +226,7 @@ Namespace SalesOrderLine.Editor
             Finally
                 ' Validation aborts are not reported as critical errors.
                 If IsAbortAndClose AndAlso IsNotValidation Then
-                    Main.MainForm.ScreenCriticalError(Me)
+                    My.Forms.MainForm.ScreenCriticalError(Me)
                 End If
             End Try
         End Sub

@@ -21,16 +21,16 @@ Public Class View
         Dim viewStructure As New List(Of ViewSection)
         ' The header holds two 32-pixel rows (64) plus 10 pixels of padding above and below (20).
         viewStructure.Add(New ViewSection With {.HeightSizeType = SizeType.Absolute, .Height = 88})
-        viewStructure(0).AddViewColumn(New ViewColumn With {.Id = Constants.View.HEADER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+        viewStructure(0).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .Padding = New Padding(10, 10, 10, 10)})
         viewStructure(0).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 32})
         viewStructure(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
         viewStructure(0).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 32})
         viewStructure(0).ViewColumns(0).ViewRows(1).ViewCells.Add(New ViewCell With {.Control = _cfg.Fields.HeaderPanelSubTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
         viewStructure.Add(New ViewSection)
-        viewStructure(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+        viewStructure(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
         ' The main panel is built again on every call to CreateScreen.
         viewStructure(1).ViewColumns(0).AddViewRow(New ViewRow With {.ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = GetMainPanel, .Padding = New Padding(5, 0, 5, 0)}}})
-        Return New LayoutPanel(viewStructure) With {.Id = Constants.View.SCREEN_PANEL}
+        Return New LayoutPanel(viewStructure) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
 
     End Function
 

@@ -38,7 +38,7 @@ Public Class View
 
     ' The header height is a percent share, not pixels, because HeightSizeType is Percent.
     Dim Sections As New List(Of ViewSection) From {New ViewSection() With {.HeightSizeType = Windows.Forms.SizeType.Percent, .Height = 118}}
-    Sections(0).AddViewColumn(New ViewColumn() With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Windows.Forms.Padding(10, 10, 10, 10)})
+    Sections(0).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Windows.Forms.Padding(10, 10, 10, 10)})
     ' Rows are addressed by index in the order they are added, so inserting a row here shifts
     ' ViewRows(1) and ViewRows(2).
     Sections(0).ViewColumns(0).AddViewRow(New ViewRow() With {.HeightSizeType = Windows.Forms.SizeType.Percent, .Height = 32})
@@ -59,7 +59,7 @@ Public Class View
     Sections(0).ViewColumns(0).ViewRows(2).ViewCells.Add(New ViewCell())
 
     Sections.Add(New ViewSection)
-    Sections(1).AddViewColumn(New ViewColumn() With {.Id = Constants.View.CONTENT_PANEL})
+    Sections(1).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
     ' The tab panels are built when this runs, and these keys are what Initialise selects by name.
     _cfg.Fields.Tabs.AddTabToTabDock("SalesOrderLine_ValidImport", GetSalesOrderLine_ValidImportPanel)
@@ -68,7 +68,7 @@ Public Class View
     Sections(1).ViewColumns(0).AddViewRow(New ViewRow() With {.ViewCells = New List(Of ViewCell) From {New ViewCell() With {.Control = _cfg.Fields.Tabs.TabDock}}})
 
 
-    Dim CustomPanel As New LayoutPanel(Sections, Nothing) With {.Id = Constants.View.SCREEN_PANEL}
+    Dim CustomPanel As New LayoutPanel(Sections, Nothing) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
 
     Return CustomPanel
 

@@ -28,7 +28,7 @@ Public Class View
         ViewSections.Add(New ViewSection with {.HeightSizeType = SizeType.Absolute, .Height = 118})
         ' Rows and cells are reached by index in the order they are added, so ViewRows(0) to (2)
         ' depend on the AddViewRow order below.
-        ViewSections(0).AddViewColumn(New ViewColumn With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor=MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+        ViewSections(0).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor=MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
         ViewSections(0).ViewColumns(0).AddViewRow(New ViewRow with {.HeightSizeType = SizeType.Absolute, .Height = 32})
         ViewSections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
         ViewSections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {.Control = _cfg.Fields.HeaderPanelUserInfoLabel, .WidthSizeType = SizeType.Absolute, .Width = 300})
@@ -41,13 +41,13 @@ Public Class View
         ViewSections.Add(New ViewSection)
         ' The expanded filter column is fixed at 215 wide. Its rows below stack the title, the
         ' filter fields, a validation line and the buttons.
-        ViewSections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor=MAINFORMSV.ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
+        ViewSections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor=MAINFORMSV.ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
         ViewSections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Padding = New Padding(0, 0, 2, 0), .HeightSizeType = SizeType.Absolute, .Height = 41, .ViewCells = New List(Of ViewCell) From {
                                                                           New ViewCell With {.Control = _cfg.Fields.FilterPanelExpandedFilterLabel},
                                                                           New ViewCell With {.Control = _cfg.Fields.FilterPanelCollapseButton, .WidthSizeType = SizeType.Absolute, .Width = 30}}})
         ' This row has no fixed height, so the filter fields take whatever height the fixed rows
         ' leave.
-        ViewSections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = GetFilterPanel()}}})
+        ViewSections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = GetFilterPanel()}}})
         ViewSections(1).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 22, .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = _cfg.Fields.Filter_ValidationLabel}}})
         ViewSections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Padding = New Padding(5, 0, 10, 0), .HeightSizeType = SizeType.Absolute, .Height = 39, .ViewCells = New List(Of ViewCell) From {
                                                                           New ViewCell With {.Control = _cfg.Fields.FilterPanelClearButton},
@@ -56,7 +56,7 @@ Public Class View
 
         ' The collapsed column starts at width 0, so only the expanded filter panel shows on first
         ' display.
-        ViewSections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.COLLAPSED_FILTER_PANEL, .BackColor= MAINFORMSV.ApplicationColor, .ForeColor= MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.Absolute, .Width = 0 })
+        ViewSections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor= MAINFORMSV.ApplicationColor, .ForeColor= MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.Absolute, .Width = 0 })
         ViewSections(1).ViewColumns(1).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 41, .ViewCells = New List(Of ViewCell) From {
                                                                           New ViewCell With {.Control = _cfg.Fields.FilterPanelExpandButton, .WidthSizeType = SizeType.Absolute, .Width = 30},
                                                                           New ViewCell()}})
@@ -66,12 +66,12 @@ Public Class View
 
         ' The content column is ViewColumns(2) only because the expanded (0) and collapsed (1)
         ' filter columns are added before it.
-        ViewSections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+        ViewSections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
         ' The tab is added to the dock before TabDock is placed in the row below.
         _cfg.Fields.Tabs.AddTabToTabDock("Grid", GetGridPanel)
         ViewSections(1).ViewColumns(2).AddViewRow(New ViewRow() With {.ViewCells = New List(Of ViewCell) From {New ViewCell() With {.Control = _cfg.Fields.Tabs.TabDock}}})
 
-        Return New RalnoRo.WinForms.Layout.Panels.LayoutPanel(ViewSections) With {.Id = Constants.View.SCREEN_PANEL}
+        Return New RalnoRo.WinForms.Layout.Panels.LayoutPanel(ViewSections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
     End Function
 
     Private Function GetGridPanel() As RalnoRo.WinForms.Layout.Panels.Panel

@@ -179,7 +179,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
 
                         ' A zero-width expanded filter column means the panel is collapsed, so F4
                         ' points the user to the expand button, otherwise to collapse.
-                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
 
                             _cfg.Fields.FilterPanelExpandButton.Highlight()
 
@@ -456,7 +456,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
             App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 
             ' Once collapsed, focus is now back on the content panel first available control
-            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
+            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
 
         End Sub
 
@@ -1900,7 +1900,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
                     ' Validation failures are shown to the user but not logged. Every other
                     ' failure is both logged and shown.
                     If Not result.IsNotValidation Then
-                        Main.MainForm.LogScreenProcResultError(result, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrderLine_BatchDestructionApproval\SalesOrderLine_BatchDestructionApproval.Details\BusinessLogic.vb", NameOf(SalesOrderLine_ApproveAllForDestruction))
+                        My.Forms.MainForm.LogScreenProcResultError(result, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrderLine_BatchDestructionApproval\SalesOrderLine_BatchDestructionApproval.Details\BusinessLogic.vb", NameOf(SalesOrderLine_ApproveAllForDestruction))
                     End If
 
                     ' Display the user error message returned from the proc

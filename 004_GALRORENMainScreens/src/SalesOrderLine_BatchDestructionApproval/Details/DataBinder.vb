@@ -148,7 +148,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
                     ' Both catch paths only set the abort flag. The critical error is raised once
                     ' here, whichever path set it.
                     If _cfg.IsAbortAndClose Then
-                        Main.MainForm.ScreenCriticalError(_cfg)
+                        My.Forms.MainForm.ScreenCriticalError(_cfg)
                     End If
                 End Try
             End With

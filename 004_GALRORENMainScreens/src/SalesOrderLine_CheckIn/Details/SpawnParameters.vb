@@ -3,8 +3,8 @@ Imports RalnoRo.WinForms.Interfaces
 Namespace SalesOrderLine_CheckIn.Details
 Public Class SpawnParameters
     Implements ISpawnParameters
-    Public Property HasSpawnCallValue As Boolean = False
-    Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+    Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+    Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
     Private _DeliveryPalletStockLocationName As String = Nothing
     Public Property DeliveryPalletStockLocationName As String
         Get

@@ -25,7 +25,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Finally
 				' Runs on success and failure alike; whenever the abort flag is set, the screen is
 				' reported as critically failed and closed.
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -37,7 +37,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -62,7 +62,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -107,7 +107,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -128,7 +128,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -153,7 +153,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -175,7 +175,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -195,7 +195,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -215,7 +215,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -234,7 +234,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -253,7 +253,7 @@ Namespace SalesOrderLine_CheckIn.Editor
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 

@@ -162,7 +162,7 @@ Namespace SalesOrderLine_Conveyor.List
 						End If
 				End Select
 
-				ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL).ResetScrollbars()
+				ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
 
 				'//State Machine settings
 				_businessLogic.RefreshState()
@@ -231,7 +231,7 @@ Namespace SalesOrderLine_Conveyor.List
 
 		Friend ReadOnly Property Screen As Object
 			Get
-				Return ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL)
+				Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 			End Get
 		End Property
 
@@ -293,13 +293,13 @@ Namespace SalesOrderLine_Conveyor.List
 		Friend Sub SelectFirstFilter()
 			' The search starts after the collapse button, so focus lands on the first tab stop
 			' that follows it.
-			ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+			ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
 		End Sub
 
 		Friend Sub SetContentPanelVisibility(ByVal isVisible As Boolean)
 
 			With Fields
-				Dim cp As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+				Dim cp As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 				' When the content panel is not found, nothing changes. Otherwise the collapse
 				' button gets full control only while the content is visible.
 				If cp IsNot Nothing Then

@@ -27,7 +27,7 @@ Public Class View
         ' Sections, columns and rows are reached by index, so each must be added before the lines
         ' that index it. ViewRows(1) is the second row added to this column.
         screenSections(0).AddViewColumn(New ViewColumn() With {
-            .Id = Constants.View.HEADER_PANEL,
+            .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
             .BackColor = MAINFORMSV.ApplicationColor,
             .ForeColor = MAINFORMSV.ForeColor,
             .Padding = New Padding(10, 10, 10, 10)
@@ -53,14 +53,14 @@ Public Class View
 
         screenSections.Add(New ViewSection())
         screenSections(1).AddViewColumn(New ViewColumn() With {
-            .Id = Constants.View.CONTENT_PANEL
+            .Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL
         })
         screenSections(1).ViewColumns(0).AddViewRow(New ViewRow())
         ' This replaces the row's cell list outright rather than adding to it. GetMainPanel is
         ' called here, so a new main panel is built each time the screen is created.
         screenSections(1).ViewColumns(0).ViewRows(0).ViewCells = New List(Of ViewCell) From {New ViewCell() With {.Control = GetMainPanel, .Padding = New Padding(5, 0, 5, 0)}}
 
-        Return New LayoutPanel(screenSections, Nothing) With {.Id = Constants.View.SCREEN_PANEL}
+        Return New LayoutPanel(screenSections, Nothing) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
     End Function
 
     Private Function GetMainPanel() As Panels.Panel

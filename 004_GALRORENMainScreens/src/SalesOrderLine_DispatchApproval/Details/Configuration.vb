@@ -28,7 +28,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
         Friend ReadOnly Property Screen As Object
             Get
                 ' The content panel is looked up by id on every access, not cached.
-                Return ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL, Nothing)
+                Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing)
             End Get
         End Property
 
@@ -252,14 +252,14 @@ Namespace SalesOrderLine_DispatchApproval.Details
 
                         ' Grid permissions are refreshed on this tab even when content is hidden
                         ' and the grid was not reloaded.
-                        _businessLogic.SalesOrderLine_DispatchApproval_RefreshControlPermissions(Constants.UserInteractionType.Refresh, Nothing)
+                        _businessLogic.SalesOrderLine_DispatchApproval_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Refresh, Nothing)
 
                 End Select
 
                 ' Refresh header caption
                 Fields.HeaderPanelSubTitleLabel.Caption = _dataBinder.GetScreenSubTitle()
 
-                ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
+                ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
 
                 CustomMethodResult = _customMethods.PostRefresh()
                 ' A failure reported by PostRefresh is rethrown as a ScreenDataException so the
@@ -297,7 +297,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
                 ' critical error is raised. This only happens when IsNotValidation holds.
                 If IsAbortAndClose AndAlso IsNotValidation Then
                     _dataBinder.IsDirty = False
-                    BusinessLogic.SalesOrderLine_DispatchApproval_RefreshControlPermissions(Constants.UserInteractionType.Refresh, Nothing)
+                    BusinessLogic.SalesOrderLine_DispatchApproval_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Refresh, Nothing)
                     MainForm.ScreenCriticalError(Me)
                 End If
             End Try
@@ -378,7 +378,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
         Friend Sub SelectFirstFilter()
             ' Moves focus forward from the collapse button to the next tab-stop control in the
             ' expanded filter panel, wrapping if needed.
-            CType(ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL, Nothing), Control).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+            CType(ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing), Control).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
         End Sub
 
         ''' <summary>
@@ -389,7 +389,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
 
             With Fields
 
-                Dim f As RalnoRo.WinForms.Layout.Panels.LayoutPanel = Base.App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+                Dim f As RalnoRo.WinForms.Layout.Panels.LayoutPanel = Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 
                 ' If the content panel is not found, neither its visibility nor the collapse
                 ' button permission is changed.

@@ -39,7 +39,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
       })
       ' The header column carries the Id Constants.View.HEADER_PANEL and uses the application
       ' colours. Its 10 px padding on every side is part of the 118 height.
-      sections(0).AddViewColumn(New ViewColumn With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Windows.Forms.Padding(10, 10, 10, 10)})
+      sections(0).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Windows.Forms.Padding(10, 10, 10, 10)})
       sections(0).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = Windows.Forms.SizeType.Absolute, .Height = 32})
       sections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = Windows.Forms.SizeType.Percent, .Width = 100})
       ' The user info label keeps a fixed 300 width. The title beside it takes the percent share
@@ -58,7 +58,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
       sections.Add(New ViewSection)
 
       ' The expanded filter column is 215 wide, with no right padding and 10 px at the bottom.
-      sections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 215, .Padding = New Windows.Forms.Padding(5, 0, 0, 10)})
+      sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 215, .Padding = New Windows.Forms.Padding(5, 0, 0, 10)})
       ' The title row is 41 high, matching the 41-high row of the collapsed column, so the two
       ' columns line up when one is swapped for the other. The collapse button keeps a fixed 30
       ' width.
@@ -76,7 +76,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
 
       ' Unlike the other rows in this column, this row sets no height. The filter panel is built
       ' once here, each time CreateScreen runs.
-      sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = GetFilterPanel()}})})
+      sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = GetFilterPanel()}})})
 
       ' This row is kept at 22 high for the filter validation label, between the filters and the
       ' buttons.
@@ -87,7 +87,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
                                                                                                                                                                                                     New ViewCell With {.Control = _cfg.Fields.FilterPanelFilterButton}})})
       ' Starts at width 0, so at first only the 215-wide expanded column beside it takes space.
       ' Both columns live in section 1 in a fixed order: expanded (0), collapsed (1), content (2).
-      sections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Windows.Forms.Padding(5, 0, 2, 10), .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 0})
+      sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Windows.Forms.Padding(5, 0, 2, 10), .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 0})
       ' The expand button is 30 wide, the same as the collapse button, followed by an empty cell.
       sections(1).ViewColumns(1).AddViewRow(New ViewRow With {.HeightSizeType = Windows.Forms.SizeType.Absolute, .Height = 41, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = _cfg.Fields.FilterPanelExpandButton, .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 30},
                                                                                                                                                                                                                                 New ViewCell})})
@@ -95,7 +95,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
       sections(1).ViewColumns(1).AddViewRow(New ViewRow With {.HeightSizeType = Windows.Forms.SizeType.Absolute, .Height = 100, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = _cfg.Fields.FilterPanelCollapsedFilterLabel, .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 36}})})
 
       ' This column sets no width. It holds only the TabDock added below.
-      sections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+      sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
       ' The tab key must match the literal in Initialise. This call runs on every CreateScreen, so
       ' a second call adds the tab to Tabs again. The tab is added here, before TabDock is put
@@ -103,7 +103,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
       _cfg.Fields.Tabs.AddTabToTabDock($"SalesOrderLine_DispatchApproval", GetSalesOrderLine_DispatchApprovalPanel())
       sections(1).ViewColumns(2).AddViewRow(New ViewRow With {.ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = _cfg.Fields.Tabs.TabDock}})})
 
-      Return New LayoutPanel(sections) With {.Id = Constants.View.SCREEN_PANEL}
+      Return New LayoutPanel(sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
     End Function
 
     Private Function GetSalesOrderLine_DispatchApprovalPanel() As Panels.Panel

@@ -52,7 +52,7 @@ Namespace SalesOrderLine_DispatchOrderProcessing.Editor
         ''' <summary>
         ''' None of the property setters below change this flag.
         ''' </summary>
-        Public Property HasVisibleFilterSpawnCallValue As Boolean
+        Public Property HasVisibleFilterSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
         Private _CurrentStockCageStockLocationName As String = Nothing
         Private _LocationID As Integer? = Nothing
         Private _LocationName As String = Nothing

@@ -31,7 +31,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
                     If e.KeyCode = Windows.Forms.Keys.F4 Then
                         ' A zero-width expanded filter column means the panel is collapsed, so F4
                         ' points the user at Expand; otherwise it points at Collapse.
-                        If RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                        If RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                             _cfg.Fields.FilterPanelExpandButton.Highlight()
                         Else
                             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -148,7 +148,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
             App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
             ' Focus moves to the first child of the content panel, which must hold at least one
             ' control.
-            _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL), Windows.Forms.TableLayoutPanel).Controls.Item(0), True)
+            _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), Windows.Forms.TableLayoutPanel).Controls.Item(0), True)
         End Sub
         Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)
             App.MainForm.ExpandFilterPanel(_cfg.IsContentShowing)

@@ -25,7 +25,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
 
         Friend ReadOnly Property Screen
             Get
-                Return ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL)
+                Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
             End Get
         End Property
         Friend ReadOnly Property BusinessLogic As BusinessLogic
@@ -148,7 +148,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
                     Case Else
                 End Select
 
-                ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL).ResetScrollbars()
+                ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
 
                 Me.SelectInitialControl()
 
@@ -233,12 +233,12 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
         Friend Sub SelectFirstFilter()
             ' Searching from the collapse button lands focus on the first tab stop after it in the
             ' expanded filter panel.
-            Me.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+            Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
         End Sub
 
         Friend Sub SetContentPanelVisibility(ByVal isVisible As Boolean)
             With Me.Fields
-                Dim layoutPanel As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+                Dim layoutPanel As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
                 ' Does nothing when the content panel is not in the dock.
                 If layoutPanel Is Nothing Then Return
 

@@ -60,7 +60,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedSummary.List
 		''' Is the Spawn Parameter Object passed with a spawn call?
 		''' </summary>
 		Public Property HasSpawnCallValue() As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
-		Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+		Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 	End Class
 
 #End Region

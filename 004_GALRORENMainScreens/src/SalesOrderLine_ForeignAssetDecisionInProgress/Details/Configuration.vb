@@ -58,7 +58,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 
 		Friend ReadOnly Property Screen
 			Get
-				Return ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL)
+				Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 			End Get
 		End Property
 
@@ -246,7 +246,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 						_businessLogic.Main_RefreshControlPermissions()
 				End Select
 				Fields.HeaderPanelSubTitleLabel.Caption = DataBinder.GetScreenSubTitle()
-				ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL).ResetScrollbars()
+				ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
 				_businessLogic.RefreshState()
 				SelectInitialControl()
 				If APSV.IsRefreshMenuCount Then My.Forms.MainForm.RefreshMenuItems()
@@ -360,7 +360,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 		''' </summary>
 		Friend Sub SelectFirstFilter()
 			' Starting at the collapse button gives focus to the first filter control after it.
-			ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(Me.Fields.FilterPanelCollapseButton, True, True, True, True)
+			ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(Me.Fields.FilterPanelCollapseButton, True, True, True, True)
 		End Sub
 
 		''' <summary>
@@ -369,7 +369,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 		''' </summary>
 		Friend Sub SetContentPanelVisibility(isVisible As Boolean)
 			With Fields
-				Dim layoutPanel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+				Dim layoutPanel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 				If layoutPanel IsNot Nothing Then
 					CType(layoutPanel, Control).Visible = isVisible
 					If isVisible Then

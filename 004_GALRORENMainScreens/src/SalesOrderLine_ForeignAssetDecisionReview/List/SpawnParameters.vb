@@ -27,7 +27,7 @@ Private _ForeignAssetDecisionID As System.Nullable(Of Integer) = Nothing
 Private _IsLastForeignAssetDecision As System.Nullable(Of Boolean) = False
 
 
-Public Property HasSpawnCallValue As Boolean
+Public Property HasSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
 Get
 Return _HasSpawnCallValue
 End Get
@@ -36,7 +36,7 @@ _HasSpawnCallValue = value
 End Set
 End Property
 
-Public Property HasVisibleFilterSpawnCallValue As Boolean
+Public Property HasVisibleFilterSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 Get
 Return _HasVisibleFilterSpawnCallValue
 End Get

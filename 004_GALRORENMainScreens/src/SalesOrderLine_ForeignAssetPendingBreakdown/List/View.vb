@@ -36,7 +36,7 @@ Public Class View
 
         ' The ViewColumns(n) and ViewRows(n) indexes below follow the order of the Add calls.
         ' Reordering or inserting an Add shifts which cell receives which control.
-        views(0).AddViewColumn(New ViewColumn With {.Id = Constants.View.HEADER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .Padding = New Windows.Forms.Padding(10, 10, 10, 10)})
+        views(0).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .Padding = New Windows.Forms.Padding(10, 10, 10, 10)})
         views(0).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = Windows.Forms.SizeType.Absolute, .Height = 32})
         views(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell() With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = Windows.Forms.SizeType.Percent, .Width = 100})
         views(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell() With {.Control = _cfg.Fields.HeaderPanelUserInfoLabel, .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 300})
@@ -51,14 +51,14 @@ Public Class View
         views.Add(New ViewSection)
         ' The expanded filter column is fixed at 215 pixels. Its Id distinguishes it from the
         ' collapsed column that shares this section.
-        views(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.EXPANDED_FILTER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 215, .Padding = New Windows.Forms.Padding(5, 0, 0, 10)})
+        views(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 215, .Padding = New Windows.Forms.Padding(5, 0, 0, 10)})
         views(1).ViewColumns(0).AddViewRow(
             New ViewRow With {.Padding = New Windows.Forms.Padding(0, 0, 2, 0), .HeightSizeType = Windows.Forms.SizeType.Absolute, .Height = 41,
                               .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = _cfg.Fields.FilterPanelExpandedFilterLabel},
                                                                        New ViewCell With {.Control = _cfg.Fields.FilterPanelCollapseButton, .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 30}}})
         ' This row has no fixed height, so it takes whatever height is left between the title row
         ' and the validation and button rows.
-        views(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = GetFilterPanel()}}})
+        views(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = GetFilterPanel()}}})
         views(1).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = Windows.Forms.SizeType.Absolute, .Height = 22,
                                                              .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = _cfg.Fields.Filter_ValidationLabel}}})
         ' The 10-pixel empty cell is only a gap between the Clear and Filter buttons.
@@ -69,7 +69,7 @@ Public Class View
 
         ' A width of 0 hides the collapsed column when the screen first opens, so only the
         ' expanded column shows. Both columns are built up front and stay in the layout.
-        views(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .Padding = New Windows.Forms.Padding(5, 0, 2, 10), .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 0})
+        views(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = ApplicationColor, .ForeColor = ForeColor, .Padding = New Windows.Forms.Padding(5, 0, 2, 10), .WidthSizeType = Windows.Forms.SizeType.Absolute, .Width = 0})
         views(1).ViewColumns(1).AddViewRow(
             New ViewRow With {.HeightSizeType = Windows.Forms.SizeType.Absolute, .Height = 41,
                               .ViewCells = New List(Of ViewCell) From {
@@ -81,14 +81,14 @@ Public Class View
 
         ' No width is set here, so the content column fills whatever the two filter columns leave:
         ' 215 + 0 pixels at start.
-        views(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+        views(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
         ' The tab must be added before TabDock is placed in the layout on the next line.
         _cfg.Fields.Tabs.AddTabToTabDock("Grid", GetGridPanel())
 
         views(1).ViewColumns(2).AddViewRow(New ViewRow With {.ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = _cfg.Fields.Tabs.TabDock}}})
 
-        Return New LayoutPanel(views) With {.Id = Constants.View.SCREEN_PANEL}
+        Return New LayoutPanel(views) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
 
     End Function
 

@@ -7,9 +7,9 @@ Public Class SpawnParameters
   ''' <summary>
   ''' Both flags start False unless the caller sets them.
   ''' </summary>
-  Public Property HasSpawnCallValue As Boolean = False
+  Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
 
-  Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+  Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
 End Class
 End Namespace

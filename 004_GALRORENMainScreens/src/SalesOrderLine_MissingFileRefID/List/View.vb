@@ -39,7 +39,7 @@ Namespace SalesOrderLine_MissingFileRefID.List
             ' one frame around the content.
             sections(0).AddViewColumn(
                 New ViewColumn() With {
-                    .Id = Constants.View.HEADER_PANEL,
+                    .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                     .BackColor = MAINFORMSV.ApplicationColor,
                     .ForeColor = MAINFORMSV.ForeColor,
                     .Padding = New Padding(10, 10, 10, 10)
@@ -115,7 +115,7 @@ Namespace SalesOrderLine_MissingFileRefID.List
             ' left padding.
             sections(1).AddViewColumn(
                 New ViewColumn() With {
-                    .Id = Constants.View.EXPANDED_FILTER_PANEL,
+                    .Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL,
                     .BackColor = MAINFORMSV.ApplicationColor,
                     .ForeColor = MAINFORMSV.ForeColor,
                     .WidthSizeType = SizeType.Absolute,
@@ -148,7 +148,7 @@ Namespace SalesOrderLine_MissingFileRefID.List
             ' are 41, 22 and 39 high.
             sections(1).ViewColumns(0).AddViewRow(
                 New ViewRow() With {
-                    .Id = Constants.View.FILTER_PANEL,
+                    .Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL,
                     .ViewCells = New List(Of ViewCell) From {
                         New ViewCell() With {
                             .Control = GetFilterPanel()
@@ -196,7 +196,7 @@ Namespace SalesOrderLine_MissingFileRefID.List
             ' expanded column is 215 wide.
             sections(1).AddViewColumn(
                 New ViewColumn() With {
-                    .Id = Constants.View.COLLAPSED_FILTER_PANEL,
+                    .Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL,
                     .BackColor = MAINFORMSV.ApplicationColor,
                     .ForeColor = MAINFORMSV.ForeColor,
                     .Padding = New Padding(5, 0, 2, 10),
@@ -240,7 +240,7 @@ Namespace SalesOrderLine_MissingFileRefID.List
             ' With no width set, this column takes the space the two filter columns leave.
             sections(1).AddViewColumn(
                 New ViewColumn() With {
-                    .Id = Constants.View.CONTENT_PANEL
+                    .Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL
                 }
             )
 
@@ -260,7 +260,7 @@ Namespace SalesOrderLine_MissingFileRefID.List
             )
 
             Return New LayoutPanel(sections) With {
-                .Id = Constants.View.SCREEN_PANEL
+                .Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL
             }
         End Function
 

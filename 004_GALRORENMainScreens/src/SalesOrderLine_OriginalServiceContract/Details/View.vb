@@ -42,7 +42,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
             ' The header holds three rows of 32, 32 and 29, which is 93, plus 10 of top and 10 of
             ' bottom padding.
             sections.Add(New ViewSection With {.HeightSizeType = SizeType.AutoSize, .Height = 118})
-            sections(0).AddViewColumn(New ViewColumn With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+            sections(0).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
             sections(0).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.AutoSize, .Height = 32})
             sections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
             sections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {.Control = _cfg.Fields.HeaderPanelUserInfoLabel, .WidthSizeType = SizeType.AutoSize, .Width = 300})
@@ -57,30 +57,30 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
             sections.Add(New ViewSection)
 
             ' Column 0 is the expanded filter panel, 215 wide.
-            sections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.AutoSize, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
+            sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.AutoSize, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
             sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Padding = New Padding(0, 0, 2, 0), .HeightSizeType = SizeType.AutoSize, .Height = 41, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = _cfg.Fields.FilterPanelExpandedFilterLabel}, New ViewCell With {.Control = _cfg.Fields.FilterPanelCollapseButton, .WidthSizeType = SizeType.AutoSize, .Width = 30}})})
             ' This is the only filter row with no size type or height set, unlike the fixed rows
             ' around it.
-            sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = GetFilterPanel()}})})
+            sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = GetFilterPanel()}})})
             sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.AutoSize, .Height = 22, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = _cfg.Fields.Filter_ValidationLabel}})})
             sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Padding = New Padding(5, 0, 10, 0), .HeightSizeType = SizeType.AutoSize, .Height = 39, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = _cfg.Fields.FilterPanelClearButton}, New ViewCell With {.WidthSizeType = SizeType.AutoSize, .Width = 10}, New ViewCell With {.Control = _cfg.Fields.FilterPanelFilterButton}})})
 
             ' Column 1 is the collapsed filter strip and starts at width 0. Only its expand button
             ' and collapsed label are placed in it.
-            sections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.AutoSize, .Width = 0})
+            sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.AutoSize, .Width = 0})
             sections(1).ViewColumns(1).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.AutoSize, .Height = 41, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = _cfg.Fields.FilterPanelExpandButton, .WidthSizeType = SizeType.AutoSize, .Width = 30}, New ViewCell})})
             sections(1).ViewColumns(1).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.AutoSize, .Height = 100, .ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = _cfg.Fields.FilterPanelCollapsedFilterLabel, .WidthSizeType = SizeType.AutoSize, .Width = 36}})})
 
             ' The content column must stay third, because ViewColumns(2) below addresses it by
             ' position.
-            sections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+            sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
             ' GetGridPanel builds a new grid panel on each call. Calling CreateScreen again also
             ' calls AddTabToTabDock with "Grid" again.
             _cfg.Fields.Tabs.AddTabToTabDock("Grid", GetGridPanel())
             ' The whole tab dock, not the grid panel, is what sits in the content column.
             sections(1).ViewColumns(2).AddViewRow(New ViewRow With {.ViewCells = New List(Of ViewCell)({New ViewCell With {.Control = _cfg.Fields.Tabs.TabDock}})})
 
-            Return New LayoutPanel(sections) With {.Id = Constants.View.SCREEN_PANEL}
+            Return New LayoutPanel(sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
         End Function
 
         ''' <summary>

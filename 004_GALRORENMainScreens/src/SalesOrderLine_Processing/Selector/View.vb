@@ -32,7 +32,7 @@ Namespace SalesOrderLine_Processing.Selector
         })
 
             viewSections(0).AddViewColumn(New Layout.Views.ViewColumn() With {
-                .Id = Constants.View.HEADER_PANEL,
+                .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                 .BackColor = MAINFORMSV.ApplicationColor,
                 .ForeColor = MAINFORMSV.ForeColor,
                 .Padding = New Padding(10, 10, 10, 10)
@@ -64,7 +64,7 @@ Namespace SalesOrderLine_Processing.Selector
 
             viewSections.Add(New Layout.Views.ViewSection())
             viewSections(1).AddViewColumn(New Layout.Views.ViewColumn() With {
-        .Id = Constants.View.CONTENT_PANEL
+        .Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL
     })
 
 
@@ -79,7 +79,7 @@ Namespace SalesOrderLine_Processing.Selector
     })
 
             Return New Layout.Panels.LayoutPanel(viewSections) With {
-    .Id = Constants.View.SCREEN_PANEL
+    .Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL
 }
 
         End Function

@@ -35,7 +35,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
                 New ViewSection With {.HeightSizeType = SizeType.Absolute, .Height = 118}
             }
 
-            viewSections(0).AddViewColumn(New ViewColumn With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+            viewSections(0).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
 
             ' Rows are then addressed by position (ViewRows(0), (1), (2)), so inserting or
             ' reordering an AddViewRow call shifts which row later cells land in.
@@ -66,7 +66,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
             ' Column index 0 is the expanded filter panel, 1 the collapsed one and 2 the content.
             ' Later code addresses them by these positions, so the AddViewColumn order must stay
             ' as it is.
-            viewSections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
+            viewSections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
             viewSections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Padding = New Padding(0, 0, 2, 0), .HeightSizeType = SizeType.Absolute, .Height = 41,
                 .ViewCells = New List(Of ViewCell) From {
                     New ViewCell With {.Control = _cfg.Fields.FilterPanelExpandedFilterLabel},
@@ -75,7 +75,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
             })
             ' This row has no fixed height, unlike the title (41), validation (22) and button (39)
             ' rows around it.
-            viewSections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = Constants.View.FILTER_PANEL,
+            viewSections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL,
                 .ViewCells = New List(Of ViewCell) From {
                     New ViewCell With {.Control = GetFilterPanel()}
                 }
@@ -95,7 +95,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
 
             ' Starts at width 0, so only the expanded filter column shows at first. The collapsed
             ' column has its own expand button and label.
-            viewSections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.Absolute, .Width = 0})
+            viewSections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.Absolute, .Width = 0})
             viewSections(1).ViewColumns(1).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 41,
                 .ViewCells = New List(Of ViewCell) From {
                     New ViewCell With {.Control = _cfg.Fields.FilterPanelExpandButton, .WidthSizeType = SizeType.Absolute, .Width = 30},
@@ -108,7 +108,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
                 }
             })
 
-            viewSections(1).AddViewColumn(New ViewColumn With {.Id = Constants.View.CONTENT_PANEL}) 'Report Content
+            viewSections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL}) 'Report Content
 
             ' Registers the tab under the key that Initialise selects. The summary grid is built
             ' here, before the tab dock is placed in the content column.
@@ -116,7 +116,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
 
             viewSections(1).ViewColumns(2).AddViewRow(New ViewRow With {.ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = _cfg.Fields.Tabs.TabDock}}})
 
-            Return New LayoutPanel(viewSections) With {.Id = Constants.View.SCREEN_PANEL}
+            Return New LayoutPanel(viewSections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
         End Function
 
         ''' <summary>

@@ -12,12 +12,12 @@ Public Class SpawnParameters
     ''' Set True by any non-Nothing assignment below and never reset, even if the value is later set
     ''' back to Nothing.
     ''' </summary>
-    Property HasSpawnCallValue As Boolean = False
+    Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
 
     ''' <summary>
     ''' Set only by the four filter properties. SalesOrderID does not touch it.
     ''' </summary>
-    Property HasVisibleFilterSpawnCallValue As Boolean = False
+    Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
     Private _ConsignmentClientID As Integer? = Nothing
     Property ConsignmentClientID As Integer?

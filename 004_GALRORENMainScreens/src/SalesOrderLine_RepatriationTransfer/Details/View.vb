@@ -70,7 +70,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
                          })
 
             sections(0).AddViewColumn(New ViewColumn With {
-                                          .Id = Constants.View.HEADER_PANEL,
+                                          .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                                           .BackColor = MAINFORMSV.ApplicationColor,
                                           .ForeColor = MAINFORMSV.ForeColor,
                                           .Padding = New Padding(10, 10, 10, 10)
@@ -111,7 +111,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
             'ExpandedFilterPanel
             sections(1).AddViewColumn(New ViewColumn With {
-                                          .Id = Constants.View.EXPANDED_FILTER_PANEL,
+                                          .Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL,
                                           .BackColor = MAINFORMSV.ApplicationColor,
                                           .ForeColor = MAINFORMSV.ForeColor,
                                           .WidthSizeType = SizeType.AutoSize,
@@ -136,7 +136,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
             ' GetFilterPanel builds a new filter panel each time CreateScreen runs. The
             ' FILTER_PANEL Id is set on this row, not on the panel inside it.
             sections(1).ViewColumns(0).AddViewRow(New ViewRow With {
-                                                  .Id = Constants.View.FILTER_PANEL,
+                                                  .Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL,
                                                   .ViewCells = New List(Of ViewCell) From {
                                                            New ViewCell With {.Control = GetFilterPanel()}
                                                        }
@@ -167,7 +167,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
             'CollapsedFilterPanel
             sections(1).AddViewColumn(New ViewColumn With {
-                                          .Id = Constants.View.COLLAPSED_FILTER_PANEL,
+                                          .Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL,
                                           .BackColor = MAINFORMSV.ApplicationColor,
                                           .ForeColor = MAINFORMSV.ForeColor,
                                           .Padding = New Padding(5, 0, 2, 10),
@@ -199,7 +199,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
             'ContentPanel
             sections(1).AddViewColumn(New ViewColumn With {
-                                          .Id = Constants.View.CONTENT_PANEL
+                                          .Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL
                                       })
 
             'Tabs
@@ -216,7 +216,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
             ' The whole screen is returned as one LayoutPanel with the SCREEN_PANEL Id. Each call
             ' builds new sections and panels around the same Field controls.
-            Return New LayoutPanel(sections) With {.Id = Constants.View.SCREEN_PANEL}
+            Return New LayoutPanel(sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
 
         End Function
 

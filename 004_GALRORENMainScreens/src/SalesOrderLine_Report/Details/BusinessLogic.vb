@@ -68,7 +68,7 @@ Public Class BusinessLogic
 				ElseIf (e.KeyCode = Keys.F4) Then
 					' A filter panel column of zero width means the panel is collapsed. F4 then
 					' points the user at the expand button, otherwise at the collapse button.
-					If App.MainForm.ScreenDock.GetColumnByLayoutPanel(constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
+					If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
 						Call _cfg.Fields.FilterPanelExpandButton.Highlight
 					Else
 						Call _cfg.Fields.FilterPanelCollapseButton.Highlight
@@ -187,7 +187,7 @@ Public Class BusinessLogic
 		Call App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 		' After collapsing, focus moves into the content panel starting from its first control.
 		' The panel must therefore hold at least one control.
-		Call _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
+		Call _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
 
 	End Sub
 

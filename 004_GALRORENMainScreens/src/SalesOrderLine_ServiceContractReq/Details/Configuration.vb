@@ -53,7 +53,7 @@ Namespace SalesOrderLine_ServiceContractReq.Details
     ''' </summary>
     Friend ReadOnly Property Screen As Object
       Get
-        Return ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL)
+        Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
       End Get
     End Property
 
@@ -242,7 +242,7 @@ Namespace SalesOrderLine_ServiceContractReq.Details
 
         End Select
 
-        ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL).ResetScrollbars()
+        ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
 
         CustomMethodResult = _customMethods.PostRefresh()
 
@@ -369,7 +369,7 @@ Namespace SalesOrderLine_ServiceContractReq.Details
     ''' Starts just after the collapse button, so the first filter control gets focus.
     ''' </summary>
     Friend Sub SelectFirstFilter()
-      CType(ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL), Control) _
+      CType(ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL), Control) _
         .SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
     End Sub
 
@@ -382,7 +382,7 @@ Namespace SalesOrderLine_ServiceContractReq.Details
     Friend Sub SetContentPanelVisibility(isVisible As Boolean)
 
       With Fields
-        Dim contentPanel As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+        Dim contentPanel As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 
         If contentPanel IsNot Nothing Then
           contentPanel.Visible = isVisible

@@ -214,7 +214,7 @@ Public Class Configuration
 
             Fields.HeaderPanelSubTitleLabel.Caption = DataBinder.GetScreenSubTitle
 
-            ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
+            ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
 
             _businessLogic.RefreshState()
 
@@ -298,7 +298,7 @@ Public Class Configuration
     Friend Sub SelectFirstFilter()
         ' Arguments are forward, tabStopOnly, nested and wrap. This selects the first tab stop
         ' after the collapse button inside the expanded filter panel.
-        ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL, Nothing).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+        ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
     End Sub
 
     ''' <summary>

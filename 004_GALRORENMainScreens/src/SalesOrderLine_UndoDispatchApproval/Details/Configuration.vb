@@ -48,7 +48,7 @@ Namespace SalesOrderLine_UndoDispatchApproval.Details
 
     Friend ReadOnly Property Screen
       Get
-        Return MyBase.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL)
+        Return MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
       End Get
     End Property
 
@@ -256,7 +256,7 @@ Namespace SalesOrderLine_UndoDispatchApproval.Details
         End Select
 
         Fields.HeaderPanelSubTitleLabel.Caption = DataBinder.GetScreenSubTitle()
-        ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL).ResetScrollbars()
+        ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
         _BusinessLogic.RefreshState()
         SelectInitialControl()
         If APSV.IsRefreshMenuCount Then My.Forms.MainForm.RefreshMenuItems()
@@ -334,7 +334,7 @@ Namespace SalesOrderLine_UndoDispatchApproval.Details
 
     Friend Sub SelectFirstFilter()
       ' Starts from the collapse button, so the next tab stop selected is the first filter.
-      MyBase.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+      MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
     End Sub
 
     ''' <summary>
@@ -343,7 +343,7 @@ Namespace SalesOrderLine_UndoDispatchApproval.Details
     ''' </summary>
     Friend Sub SetContentPanelVisibility(ByVal isVisible As Boolean)
       With Fields
-        Dim _panel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+        Dim _panel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
         If Not _panel Is Nothing Then
           _panel.Visible = isVisible
           If isVisible Then

@@ -129,7 +129,7 @@ Public Class BusinessLogic
 
                     ' A zero-width expanded filter column means the panel is collapsed, so F4
                     ' points the user to Expand. Otherwise it points to Collapse.
-                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
 
                         _cfg.Fields.FilterPanelExpandButton.Highlight()
 
@@ -318,7 +318,7 @@ Public Class BusinessLogic
         App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
         ' After collapsing, focus moves to the first control of the content panel so the keyboard
         ' stays inside the screen.
-        _cfg.SelectNextControl(CType(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), Control), True)
+        _cfg.SelectNextControl(CType(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), Control), True)
 
     End Sub
 

@@ -37,7 +37,7 @@ Namespace SalesOrderLine_WorkReq.Editor
             ' The Id marks this column as the header panel through Constants.View.HEADER_PANEL.
             ' Keep the constant when restyling, so anything that looks the column up by Id still
             ' finds it.
-            sections(0).AddViewColumn(New ViewColumn() With {.Id = Constants.View.HEADER_PANEL,
+            sections(0).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                                                              .BackColor = ApplicationColor,
                                                              .ForeColor = ForeColor,
                                                              .Padding = New Padding(10, 10, 10, 10)})
@@ -60,7 +60,7 @@ Namespace SalesOrderLine_WorkReq.Editor
             ' This section gets no height settings, unlike the fixed 88-pixel header above it. The
             ' main panel goes in here.
             sections.Add(New ViewSection())
-            sections(1).AddViewColumn(New ViewColumn() With {.Id = Constants.View.CONTENT_PANEL})
+            sections(1).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
             ' GetMainPanel is called here without parentheses, so a new main panel is built on
             ' every CreateScreen call. A 5-pixel padding on the left and right keeps it off the
             ' screen edges.
@@ -69,7 +69,7 @@ Namespace SalesOrderLine_WorkReq.Editor
                                                                                            .Padding = New Padding(5, 0, 5, 0)}
                                                                      }})
             ' The Id lets the finished screen be identified through Constants.View.SCREEN_PANEL.
-            Dim layoutPanel As New LayoutPanel(sections) With {.Id = Constants.View.SCREEN_PANEL}
+            Dim layoutPanel As New LayoutPanel(sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
             Return layoutPanel
         End Function
 

@@ -3,7 +3,7 @@ Public Class SpawnParameters
     Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
 
     Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
-    Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+    Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
     Private _SalesOrderLoadID As Int32? = Nothing
     Public Property SalesOrderLoadID As Int32?

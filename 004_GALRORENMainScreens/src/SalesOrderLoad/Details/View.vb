@@ -37,7 +37,7 @@ Namespace SalesOrderLoad.Details
 
             ' The header column has three fixed rows of 32, 32 and 29 pixels inside the 118-pixel
             ' section.
-            sections(0).AddViewColumn(New Layout.Views.ViewColumn With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+            sections(0).AddViewColumn(New Layout.Views.ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
             sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 32})
             sections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
             ' The user info label keeps a fixed 300 pixels, and the title takes the rest of the
@@ -52,7 +52,7 @@ Namespace SalesOrderLoad.Details
             sections(0).ViewColumns(0).ViewRows(2).ViewCells.Add(New Layout.Views.ViewCell)
 
             sections.Add(New Layout.Views.ViewSection)
-            sections(1).AddViewColumn(New Layout.Views.ViewColumn With {.Id = Constants.View.CONTENT_PANEL})
+            sections(1).AddViewColumn(New Layout.Views.ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
             ' These tab names are the keys that SelectTab uses. Each call adds both tabs again to
             ' the same tab dock held by the configuration.
@@ -62,7 +62,7 @@ Namespace SalesOrderLoad.Details
             ' The tab dock is placed only after both tabs have been added to it.
             sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow With {.ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell With {.Control = _cfg.Fields.Tabs.TabDock}}})
 
-            Return New Layout.Panels.LayoutPanel(sections) With {.Id = Constants.View.SCREEN_PANEL}
+            Return New Layout.Panels.LayoutPanel(sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
         End Function
         ''' <summary>
         ''' Left column: eleven 29-pixel rows, each with a 150-pixel label and a field filling the

@@ -81,7 +81,7 @@ Public Class BusinessLogic
       ElseIf e.KeyCode = Keys.F4 Then
         ' A zero-width expanded filter column means the panel is collapsed, so F4 highlights the
         ' button that would expand it.
-        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
+        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
           _cfg.Fields.FilterPanelExpandButton.Highlight()
         Else
           _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -193,7 +193,7 @@ Public Class BusinessLogic
   Public Sub CollapseFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)
     App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
     ' Focus moves to the first control in the content panel, so it is not left on a hidden filter.
-    _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
+    _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
   End Sub
 
   Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)

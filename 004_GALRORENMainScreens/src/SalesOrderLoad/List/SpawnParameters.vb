@@ -15,8 +15,8 @@ Namespace SalesOrderLoad.List
 		End Sub
 #End Region
 #Region "Properties and_or_Methods"
-		Public Property HasSpawnCallValue As Boolean
-		Public Property HasVisibleFilterSpawnCallValue As Boolean
+		Public Property HasSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+		Public Property HasVisibleFilterSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 #End Region
 	End Class
 End Namespace

@@ -2,8 +2,8 @@ Namespace SalesOrderTransferLineImport.Details
 Public Class SpawnParameters
     Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
 
-    Public Property HasSpawnCallValue As Boolean = False
-    Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+    Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+    Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
     Private _SalesOrderID As Integer? = Nothing
     Public Property SalesOrderID() As Integer?

@@ -435,7 +435,7 @@ Namespace ServiceContract.Details
                     ' refresh already sees unsaved changes.
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified, Nothing)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified, Nothing)
 
                     ' Of the form fields, only IsActive also calls RefreshState after the
                     ' permission refresh.
@@ -465,7 +465,7 @@ Namespace ServiceContract.Details
                     ' interaction type.
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified, Nothing)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified, Nothing)
 
                 End With
             Catch ex As ScreenDataException
@@ -491,7 +491,7 @@ Namespace ServiceContract.Details
                     ' interaction type.
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified, Nothing)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified, Nothing)
 
                 End With
             Catch ex As ScreenDataException
@@ -518,7 +518,7 @@ Namespace ServiceContract.Details
                     ' refreshes permissions.
                     _cfg.DataBinder.IsDirty = True
 
-                    Main_RefreshControlPermissions(Constants.UserInteractionType.Unspecified, Nothing)
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Unspecified, Nothing)
 
                 End With
             Catch ex As ScreenDataException

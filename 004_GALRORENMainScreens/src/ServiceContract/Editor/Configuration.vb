@@ -129,7 +129,7 @@ Namespace ServiceContract.Editor
         ' main form.
         If IsAbortAndClose Then
 
-          GALROREN.Main.MainForm.ScreenCriticalError(Me)
+          My.Forms.MainForm.ScreenCriticalError(Me)
 
         End If
 
@@ -210,7 +210,7 @@ Namespace ServiceContract.Editor
         ' Only aborts that are not validation failures are reported as critical.
         If IsAbortAndClose AndAlso IsNotValidation Then
 
-          GALROREN.Main.MainForm.ScreenCriticalError(Me)
+          My.Forms.MainForm.ScreenCriticalError(Me)
 
         End If
 

@@ -238,7 +238,7 @@ Namespace ServiceContract.Editor
           ' message in either case.
           If ProcResult.IsNotValidation Then
 
-            GALROREN.Main.MainForm.LogScreenProcResultError(ProcResult)
+            My.Forms.MainForm.LogScreenProcResultError(ProcResult)
 
           End If
           MessageBoxHelper.ShowOK(ProcResult.UserErrorMessage(Nothing, Nothing), False)

@@ -87,7 +87,7 @@ Namespace ServiceContract.List
                         ' F4 only highlights the button that would change the filter panel. The
                         ' panel is collapsed exactly when its column width is 0, and then Expand
                         ' is highlighted.
-                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then 'Filter Panel is collapsed when Width = 0
+                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then 'Filter Panel is collapsed when Width = 0
                             _cfg.Fields.FilterPanelExpandButton.Highlight()
                         Else
                             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -222,7 +222,7 @@ Namespace ServiceContract.List
             App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
             ' Focus moves to the first child of the content panel, which must contain at least one
             ' control.
-            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL, Nothing), System.Windows.Forms.Control).Controls(0), True)
+            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), System.Windows.Forms.Control).Controls(0), True)
         End Sub
         Public Sub ExpandFilterButton_Click(sender As System.Object, e As System.EventArgs)
             App.MainForm.ExpandFilterPanel(_cfg.IsContentShowing)

@@ -105,7 +105,7 @@ Namespace ServiceContractAssignment.Details
         ' Finally also runs on success, so the critical error is raised only when a catch above
         ' set the abort flag.
         If IsAbortAndClose Then
-          GALROREN.Main.MainForm.ScreenCriticalError(Me)
+          My.Forms.MainForm.ScreenCriticalError(Me)
         End If
       End Try
     End Sub
@@ -198,7 +198,7 @@ Namespace ServiceContractAssignment.Details
         SelectInitialControl()
 
         If APSV.IsRefreshMenuCount Then
-          GALROREN.Main.MainForm.RefreshMenuItems()
+          My.Forms.MainForm.RefreshMenuItems()
         End If
 
         ' The panel collapses only when content is showing and the user setting allows it.
@@ -223,7 +223,7 @@ Namespace ServiceContractAssignment.Details
           ' shown.
           DataBinder.IsDirty = False 'no more refreshing screens data
           BusinessLogic.Main_RefreshControlPermissions(UserInteractionType.DataRefresh)
-          GALROREN.Main.MainForm.ScreenCriticalError(Me)
+          My.Forms.MainForm.ScreenCriticalError(Me)
         End If
       End Try
     End Sub

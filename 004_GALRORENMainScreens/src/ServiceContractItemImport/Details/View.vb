@@ -39,7 +39,7 @@ Namespace ServiceContractItemImport.Details
             viewSections.Add(New ViewSection With {.HeightSizeType = SizeType.Absolute,
                 .Height = 118})
             viewSections(0).AddViewColumn(New ViewColumn() With {
-                                                .Id = Constants.View.HEADER_PANEL,
+                                                .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                                                 .BackColor = ApplicationColor,
                                                 .ForeColor = ForeColor,
                                                 .Padding = New Padding(10, 10, 10, 10)})
@@ -69,7 +69,7 @@ Namespace ServiceContractItemImport.Details
             viewSections(0).ViewColumns(0).ViewRows(2).ViewCells.Add(New ViewCell())
 
             viewSections.Add(New ViewSection())
-            viewSections(1).AddViewColumn(New ViewColumn() With {.Id = Constants.View.CONTENT_PANEL})
+            viewSections(1).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
             ' Both tabs are added before TabDock is placed in the content row. These keys are also
             ' the names used by SelectTab.
@@ -85,7 +85,7 @@ Namespace ServiceContractItemImport.Details
                 }
             })
             Return New LayoutPanel(viewSections) With {
-                .Id = Constants.View.SCREEN_PANEL
+                .Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL
             }
         End Function
 

@@ -74,7 +74,7 @@ Public Class BusinessLogic
     Finally
       ' When any step above set abort-and-close, the screen is reported as a critical error.
       If _cfg.IsAbortAndClose Then
-        Main.MainForm.ScreenCriticalError(_cfg)
+        My.Forms.MainForm.ScreenCriticalError(_cfg)
       End If
     End Try
 
@@ -122,7 +122,7 @@ Public Class BusinessLogic
       _cfg.SetAbortAndClose(ex)
     Finally
       If _cfg.IsAbortAndClose Then
-        Main.MainForm.ScreenCriticalError(_cfg)
+        My.Forms.MainForm.ScreenCriticalError(_cfg)
       End If
     End Try
 
@@ -165,7 +165,7 @@ Public Class BusinessLogic
       _cfg.SetAbortAndClose(ex)
     Finally
       If _cfg.IsAbortAndClose Then
-        Main.MainForm.ScreenCriticalError(_cfg)
+        My.Forms.MainForm.ScreenCriticalError(_cfg)
       End If
     End Try
 
@@ -190,7 +190,7 @@ Public Class BusinessLogic
       _cfg.SetAbortAndClose(ex)
     Finally
       If _cfg.IsAbortAndClose Then
-        Main.MainForm.ScreenCriticalError(_cfg)
+        My.Forms.MainForm.ScreenCriticalError(_cfg)
       End If
     End Try
 
@@ -271,7 +271,7 @@ Public Class BusinessLogic
       _cfg.SetAbortAndClose(ex)
     Finally
       If _cfg.IsAbortAndClose Then
-        Main.MainForm.ScreenCriticalError(_cfg)
+        My.Forms.MainForm.ScreenCriticalError(_cfg)
       End If
     End Try
 

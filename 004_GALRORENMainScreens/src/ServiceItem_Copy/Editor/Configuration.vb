@@ -128,7 +128,7 @@ Public Class Configuration
         SetAbortAndClose(ex)
       Finally
         If IsAbortAndClose Then
-          Main.MainForm.ScreenCriticalError(Me)
+          My.Forms.MainForm.ScreenCriticalError(Me)
         End If
       End Try
 
@@ -200,7 +200,7 @@ Public Class Configuration
       SelectInitialControl()
 
       If APSV.IsRefreshMenuCount Then
-        Main.MainForm.RefreshMenuItems()
+        My.Forms.MainForm.RefreshMenuItems()
       End If
 
     Catch s_ex As Common.Structures.ScreenDataException
@@ -213,7 +213,7 @@ Public Class Configuration
     Finally
       ' A critical error is reported only when IsNotValidation is also true.
       If IsAbortAndClose AndAlso IsNotValidation Then
-        Main.MainForm.ScreenCriticalError(Me)
+        My.Forms.MainForm.ScreenCriticalError(Me)
       End If
 
     End Try

@@ -70,7 +70,7 @@ Public Class Configuration
     ''' </summary>
     Friend ReadOnly Property Screen()
         Get
-            Return Me.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL, Nothing)
+            Return Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing)
         End Get
     End Property
 
@@ -264,7 +264,7 @@ Public Class Configuration
 
             Me.Fields.HeaderPanelSubTitleLabel.Caption = Me.DataBinder.GetScreenSubTitle()
 
-            Me.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL).ResetScrollbars()
+            Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
             Me._businessLogic.RefreshState()
             Me.SelectInitialControl()
 
@@ -370,7 +370,7 @@ Public Class Configuration
     ''' it in the expanded filter panel.
     ''' </summary>
     Friend Sub SelectFirstFilter()
-        CType(Me.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL, Nothing), Control).SelectNextControl(Me.Fields.FilterPanelCollapseButton, True, True, True, True)
+        CType(Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing), Control).SelectNextControl(Me.Fields.FilterPanelCollapseButton, True, True, True, True)
     End Sub
 
     ''' <summary>
@@ -380,7 +380,7 @@ Public Class Configuration
         With Me.Fields
             Dim _contentPanel As RalnoRo.WinForms.Layout.Panels.LayoutPanel
 
-            _contentPanel = Base.App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+            _contentPanel = Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
             If _contentPanel IsNot Nothing Then
                 _contentPanel.Visible = isVisible
                 'If tab control not visible, don't give this button focus otherwise it disables tab function as well

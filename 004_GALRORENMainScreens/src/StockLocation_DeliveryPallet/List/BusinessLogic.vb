@@ -46,7 +46,7 @@ Namespace StockLocation_DeliveryPallet.List
 
           ' A zero-width filter column means the panel is collapsed, so the expand button is
           ' highlighted. Otherwise the collapse button is highlighted.
-          If App.MainForm.ScreenDock.GetColumnByLayoutPanel(Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
+          If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
             _cfg.Fields.FilterPanelExpandButton.Highlight()
           Else
             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -180,7 +180,7 @@ Namespace StockLocation_DeliveryPallet.List
       App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 
       ' After collapsing, focus moves to the first control of the content panel.
-      _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL), System.Windows.Forms.TableLayoutPanel).Controls(0), True)
+      _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), System.Windows.Forms.TableLayoutPanel).Controls(0), True)
 
     End Sub
 

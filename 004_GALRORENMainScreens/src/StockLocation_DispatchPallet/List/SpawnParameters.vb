@@ -7,10 +7,10 @@ Namespace StockLocation_DispatchPallet.List
 Public Class SpawnParameters
 Implements ISpawnParameters
 #Region "HasSpawnCallValue"
-    Public Property HasSpawnCallValue As Boolean = False
+    Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
 #End Region
 #Region "HasVisibleFilterSpawnCallValue"
-    Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+    Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 #End Region
 End Class
 End Namespace

@@ -27,7 +27,7 @@ Public Class SpawnParameters
     ''' Not part of ISpawnParameters, so callers holding only the interface cannot see this flag.
     ''' </summary>
     Private _HasVisibleFilterSpawnCallValue As Boolean
-    Public Property HasVisibleFilterSpawnCallValue As Boolean
+    Public Property HasVisibleFilterSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
         Set(value As Boolean)
             _HasVisibleFilterSpawnCallValue = value
         End Set

@@ -9,7 +9,7 @@ Module SCREENDATA
     Public Function IsValid() As Boolean
         If CacheItem Is Nothing Then Return False
 
-        If Not Helpers.APSV.DataLayer.StockLocation_SimpleList.CacheExists(CacheItem.CacheItemID) _
+        If Not GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_SimpleList.CacheExists(CacheItem.CacheItemID) _
       Or CacheItem.ExpiryDateTime <= Date.Now Then
 
             CacheItem = Nothing

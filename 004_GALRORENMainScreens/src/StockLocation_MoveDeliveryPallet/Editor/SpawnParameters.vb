@@ -2,8 +2,8 @@ Namespace StockLocation_MoveDeliveryPallet.Editor
 Public Class SpawnParameters
     Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
 
-    Property HasSpawnCallValue As Boolean = False
-    Property HasVisibleFilterSpawnCallValue As Boolean = False
+    Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+    Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
     Private _StockLocationName As String = Nothing
 

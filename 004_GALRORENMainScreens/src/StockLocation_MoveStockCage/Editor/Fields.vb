@@ -163,8 +163,8 @@ Namespace StockLocation_MoveStockCage.Editor
     Public Class SpawnParameters
         Implements ISpawnParameters
 
-        Public Property HasSpawnCallValue As Boolean = False
-        Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+        Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+        Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
         Public Property StockLocationName As String
             Get

@@ -13,7 +13,7 @@ Namespace StockLocation_StockCage.Editor
         ''' <summary>
         ''' No member of this class sets this flag; callers set it directly.
         ''' </summary>
-        Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+        Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
         Private _AssetTypeID As System.Nullable(Of Integer) = Nothing
         Private _ConsignmentClientID As System.Nullable(Of Integer) = Nothing

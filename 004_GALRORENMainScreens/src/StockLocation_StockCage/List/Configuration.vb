@@ -62,7 +62,7 @@ Public Class Configuration
 
   Friend ReadOnly Property Screen
     Get
-      Return Me.ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL)
+      Return Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
     End Get
   End Property
 
@@ -310,7 +310,7 @@ Public Class Configuration
           If Me.IsAbortAndClose Then Exit Sub
       End Select
 
-      ScreenWindow.ScreenPanel.FindPanelById(Constants.View.FILTER_PANEL).ResetScrollbars()
+      ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
 
       BusinessLogic.RefreshState()
 
@@ -421,7 +421,7 @@ Public Class Configuration
 
     ' Starts from the collapse button with wrap on, so focus goes to the first tab stop after that
     ' button in the expanded filter panel.
-    ScreenWindow.ScreenPanel.FindPanelById(Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(ctl:=Fields.FilterPanelCollapseButton, forward:=True, tabStopOnly:=True, nested:=True, wrap:=True)
+    ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(ctl:=Fields.FilterPanelCollapseButton, forward:=True, tabStopOnly:=True, nested:=True, wrap:=True)
 
   End Sub
 
@@ -433,7 +433,7 @@ Public Class Configuration
 
     With Fields
 
-      Dim panel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(Constants.View.CONTENT_PANEL)
+      Dim panel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 
       If Not panel Is Nothing Then
 

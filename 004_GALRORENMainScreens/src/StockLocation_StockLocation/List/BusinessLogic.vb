@@ -78,7 +78,7 @@ Public Class BusinessLogic
           End If
       ElseIf e.KeyCode = Keys.F4 Then 'Expand filters
         ' A width of 0 means the filter panel is collapsed, so F4 toggles it.
-        If WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+        If WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
           _cfg.Fields.FilterPanelExpandButton.Highlight()
         Else
           _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -209,7 +209,7 @@ Public Class BusinessLogic
 
   Public Sub CollapseFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)
     WinForms.Base.App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
-    _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
+    _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
   End Sub
 
   Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)

@@ -414,7 +414,7 @@ Partial Public Class Configuration
     ''' Utility function to expedite the finding of the first filter
     ''' </summary>
     Friend Sub SelectFirstFilter()
-        Dim filterPanel As RalnoRo.WinForms.Controls.Panels.Panel = Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing)
+        Dim filterPanel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing)
         ' Starting from the collapse button, this focuses the first tab-stop control after it,
         ' wrapping if needed.
         filterPanel.SelectNextControl(Me.Fields.FilterPanelCollapseButton, True, True, True, True)

@@ -124,7 +124,7 @@ Namespace StockLocation_Summary.Details
 			Finally
 				' ScreenCriticalError is reached only when one of the catches above has set the
 				' abort flag.
-				If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -213,7 +213,7 @@ Namespace StockLocation_Summary.Details
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -298,7 +298,7 @@ Namespace StockLocation_Summary.Details
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 
@@ -440,7 +440,7 @@ Namespace StockLocation_Summary.Details
 			Catch ex As Exception
 				_cfg.SetAbortAndClose(ex)
 			Finally
-				If _cfg.IsAbortAndClose Then GALROREN.Main.MainForm.ScreenCriticalError(_cfg)
+				If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 			End Try
 		End Sub
 

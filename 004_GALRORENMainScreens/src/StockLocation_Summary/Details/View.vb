@@ -36,7 +36,7 @@ Namespace StockLocation_Summary.Details
             })
             With sections
                 .Item(0).AddViewColumn(New Layout.Views.ViewColumn With {
-                    .Id = Constants.View.HEADER_PANEL,
+                    .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
                     .BackColor = ApplicationColor,
                     .ForeColor = MAINFORMSV.ForeColor,
                     .Padding = New Padding(10, 10, 10, 10)
@@ -92,7 +92,7 @@ Namespace StockLocation_Summary.Details
                     ' starts at 0, so the screen opens with the filters expanded. The Ids are what
                     ' tell the two columns apart.
                     .AddViewColumn(New Layout.Views.ViewColumn With {
-                        .Id = Constants.View.EXPANDED_FILTER_PANEL,
+                        .Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL,
                       .BackColor = ApplicationColor,
                       .ForeColor = MAINFORMSV.ForeColor,
                       .WidthSizeType = Forms.SizeType.Absolute,
@@ -120,7 +120,7 @@ Namespace StockLocation_Summary.Details
                         ' controls from GetFilterPanel get whatever height the 41, 22 and 39 rows
                         ' leave.
                         .AddViewRow(New Layout.Views.ViewRow With {
-                            .Id = Constants.View.FILTER_PANEL,
+                            .Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL,
                             .ViewCells = New List(Of Layout.Views.ViewCell) From {
                                 New Layout.Views.ViewCell With {
                                     .Control = GetFilterPanel
@@ -159,7 +159,7 @@ Namespace StockLocation_Summary.Details
                     End With
                     'Collapsed Panel
                     .AddViewColumn(New Layout.Views.ViewColumn With {
-                        .Id = Constants.View.COLLAPSED_FILTER_PANEL,
+                        .Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL,
                         .BackColor = ApplicationColor,
                         .ForeColor = MAINFORMSV.ForeColor,
                         .Padding = New Padding(5, 0, 2, 10),
@@ -198,7 +198,7 @@ Namespace StockLocation_Summary.Details
                     ' The content column must stay third, because the tab dock below is placed
                     ' through ViewColumns(2).
                     .AddViewColumn(New Layout.Views.ViewColumn With {
-                        .Id = Constants.View.CONTENT_PANEL
+                        .Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL
                       })
                     ' Tabs are added to the dock before the dock is put into a cell. The
                     ' "StockLocation_Summary" key is the one Initialise selects.
@@ -214,7 +214,7 @@ Namespace StockLocation_Summary.Details
                 End With
             End With
             Return New Layout.Panels.LayoutPanel(sections) With {
-              .Id = Constants.View.SCREEN_PANEL
+              .Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL
           }
         End Function
 

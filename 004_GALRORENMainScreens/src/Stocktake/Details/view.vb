@@ -41,7 +41,7 @@ Namespace Stocktake.Details
             ' Three rows of 32 + 32 + 29 = 93, plus 10 px padding above and below, need 113 of
             ' these 118 px. Rows added to the header need this height raised.
             vs.Add(New ViewSection() With {.HeightSizeType = Windows.Forms.SizeType.Absolute, .Height = 118})
-            vs(0).AddViewColumn(New ViewColumn() With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Windows.Forms.Padding(10, 10, 10, 10)})
+            vs(0).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Windows.Forms.Padding(10, 10, 10, 10)})
             vs(0).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = Windows.Forms.SizeType.Absolute, .Height = 32})
             vs(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell() With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = Windows.Forms.SizeType.Percent, .Width = 100})
             ' The user-info label keeps a fixed 300 px, and the title at 100 percent takes the
@@ -57,7 +57,7 @@ Namespace Stocktake.Details
             vs(0).ViewColumns(0).ViewRows(2).ViewCells.Add(New ViewCell())
 
             vs.Add(New ViewSection())
-            vs(1).AddViewColumn(New ViewColumn() With {.Id = Constants.View.CONTENT_PANEL})
+            vs(1).AddViewColumn(New ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
             ' Each string is the key the tab is registered under, and Initialise selects "Main" by
             ' that key. Every tab panel is built anew on each CreateScreen call.

@@ -8,8 +8,8 @@ Public Class SpawnParameters
     ''' <summary>
     ''' Set once any value is supplied; the setters never reset these flags back to False.
     ''' </summary>
-    Public Property HasSpawnCallValue As Boolean = False
-    Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+    Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+    Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
     ''' <summary>
     ''' Only True counts as passed; False or Nothing leave both flags unchanged.

@@ -22,31 +22,31 @@ Namespace StocktakeAsset.Editor
    With _cfg.Fields
     'Add ENTERPRESS
     '-----------------------------------------------------------------------------------------------------------------------------------------------
-    RemoveHandler .AssetSerialNoTextBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
+    RemoveHandler .AssetSerialNoTextBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
     ' Removing before adding keeps exactly one handler attached if PostInitialise runs more than
     ' once. Removing a handler that is not attached does nothing. Enter then moves focus like Tab.
-    AddHandler .AssetSerialNoTextBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
+    AddHandler .AssetSerialNoTextBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
 
-    RemoveHandler .AssetModelIDComboBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
-    AddHandler .AssetModelIDComboBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
+    RemoveHandler .AssetModelIDComboBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
+    AddHandler .AssetModelIDComboBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
 
-    RemoveHandler .ManufacturerIDComboBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
-    AddHandler .ManufacturerIDComboBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
+    RemoveHandler .ManufacturerIDComboBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
+    AddHandler .ManufacturerIDComboBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
 
-    RemoveHandler .BadgeClientIDComboBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
-    AddHandler .BadgeClientIDComboBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
+    RemoveHandler .BadgeClientIDComboBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
+    AddHandler .BadgeClientIDComboBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
 
-    RemoveHandler .LabelClientIDComboBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
-    AddHandler .LabelClientIDComboBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
+    RemoveHandler .LabelClientIDComboBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
+    AddHandler .LabelClientIDComboBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
 
-    RemoveHandler .ModuleSerialNoTextBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
-    AddHandler .ModuleSerialNoTextBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
+    RemoveHandler .ModuleSerialNoTextBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
+    AddHandler .ModuleSerialNoTextBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
 
-    RemoveHandler .ManufactureYearComboBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
-    AddHandler .ManufactureYearComboBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
+    RemoveHandler .ManufactureYearComboBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
+    AddHandler .ManufactureYearComboBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
 
-    RemoveHandler .ReSortParentStockLocationNameTextBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
-    AddHandler .ReSortParentStockLocationNameTextBox.EnterKeyPressed, AddressOf GALROREN.Main.MainForm.SendTabKeyPress
+    RemoveHandler .ReSortParentStockLocationNameTextBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
+    AddHandler .ReSortParentStockLocationNameTextBox.EnterKeyPressed, AddressOf My.Forms.MainForm.SendTabKeyPress
     '-----------------------------------------------------------------------------------------------------------------------------------------------
 
     RemoveHandler .ReSortStockLayerStockLocationNameTextBox.EnterKeyPressed, AddressOf SaveButtonClick

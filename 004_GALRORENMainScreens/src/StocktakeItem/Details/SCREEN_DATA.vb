@@ -74,7 +74,7 @@ Namespace StocktakeItem.Details
         Private _StocktakeStockLocationID As Integer? = Nothing
 
 
-        Public Property HasSpawnCallValue As Boolean
+        Public Property HasSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
             Get
                 Return _HasSpawnCallValue
             End Get
@@ -82,7 +82,7 @@ Namespace StocktakeItem.Details
                 _HasSpawnCallValue = value
             End Set
         End Property
-        Public Property HasVisibleFilterSpawnCallValue As Boolean
+        Public Property HasVisibleFilterSpawnCallValue As Boolean Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
             Get
                 Return _HasVisibleFilterSpawnCallValue
             End Get

@@ -33,7 +33,7 @@ Namespace StocktakeItem.Details
             ' bottom padding of 10 each bring it to 113, leaving 5 spare.
             Sections.Add(New Views.ViewSection() With {.HeightSizeType = System.Windows.Forms.SizeType.Absolute, .Height = 118})
             'Header panel
-            Sections(0).AddViewColumn(New Views.ViewColumn() With {.Id = Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+            Sections(0).AddViewColumn(New Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
             ' ViewRows(0), (1) and (2) below refer to the rows in the order they are added here.
             ' Inserting a row earlier changes which row each index reaches.
             Sections(0).ViewColumns(0).AddViewRow(New Views.ViewRow() With {.HeightSizeType = System.Windows.Forms.SizeType.Absolute, .Height = 32})
@@ -58,7 +58,7 @@ Namespace StocktakeItem.Details
 
             Sections.Add(New Views.ViewSection())
             'Left section of Filter panel
-            Sections(1).AddViewColumn(New Views.ViewColumn() With {.Id = Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = System.Windows.Forms.SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
+            Sections(1).AddViewColumn(New Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = System.Windows.Forms.SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
             Sections(1).ViewColumns(0).AddViewRow(New Views.ViewRow() With {.Padding = New Padding(0, 0, 2, 0), .HeightSizeType = System.Windows.Forms.SizeType.Absolute, .Height = 41,
                                                                    .ViewCells = New List(Of Views.ViewCell) From {
                                                                              New Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelExpandedFilterLabel},
@@ -66,7 +66,7 @@ Namespace StocktakeItem.Details
                                                                          }})
             ' Unlike the rows around it, this row has no fixed height. The rows above and below it
             ' are 41, 22 and 39 high.
-            Sections(1).ViewColumns(0).AddViewRow(New Views.ViewRow() With {.Id = Constants.View.FILTER_PANEL,
+            Sections(1).ViewColumns(0).AddViewRow(New Views.ViewRow() With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL,
                                                                    .ViewCells = New List(Of Views.ViewCell) From {
                                                                              New Views.ViewCell() With {.Control = GetFilterPanel()}
                                                                          }})
@@ -82,7 +82,7 @@ Namespace StocktakeItem.Details
                                                                          }})
 
             'Right section of Filter panel
-            Sections(1).AddViewColumn(New Views.ViewColumn() With {.Id = Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = System.Windows.Forms.SizeType.Absolute, .Width = 0})
+            Sections(1).AddViewColumn(New Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = System.Windows.Forms.SizeType.Absolute, .Width = 0})
             Sections(1).ViewColumns(1).AddViewRow(New Views.ViewRow() With {.HeightSizeType = System.Windows.Forms.SizeType.Absolute, .Height = 41,
                                                                    .ViewCells = New List(Of Views.ViewCell) From {
                                                                              New Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelExpandButton, .WidthSizeType = System.Windows.Forms.SizeType.Absolute, .Width = 30},
@@ -97,7 +97,7 @@ Namespace StocktakeItem.Details
             ' Section 1 columns are reached by position: 0 is the expanded filter column, 1 the
             ' collapsed one, 2 the content. Adding a column before these shifts every ViewColumns
             ' index used below.
-            Sections(1).AddViewColumn(New Views.ViewColumn() With {.Id = Constants.View.CONTENT_PANEL})
+            Sections(1).AddViewColumn(New Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
             ' This registers the item panel under the "StocktakeItem" tab name that Initialise
             ' later passes to SelectTab, so the two strings must stay identical. The registration
             ' happens here, before TabDock is placed in the content column.
@@ -105,7 +105,7 @@ Namespace StocktakeItem.Details
             Sections(1).ViewColumns(2).AddViewRow(New Views.ViewRow With {.ViewCells = New List(Of Views.ViewCell) From {New Views.ViewCell With {.Control = _cfg.Fields.Tabs.TabDock}}})
 
 
-            Return New LayoutPanel(Sections) With {.Id = Constants.View.SCREEN_PANEL}
+            Return New LayoutPanel(Sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
         End Function
         ''' <summary>
         ''' The grid fills a 100 percent section. A 35-high section below it holds a 30-high row

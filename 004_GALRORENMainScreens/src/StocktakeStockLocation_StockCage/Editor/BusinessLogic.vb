@@ -71,7 +71,7 @@ Namespace StocktakeStockLocation_StockCage.Editor
         ' If Abort has been flagged then close the dialog with error
         If _cfg.IsAbortAndClose = True Then
           ' Runs on every exit path, so an abort flagged elsewhere is also handled here.
-          Main.MainForm.ScreenCriticalError(_cfg)
+          My.Forms.MainForm.ScreenCriticalError(_cfg)
         End If
       End Try
 
@@ -100,7 +100,7 @@ Namespace StocktakeStockLocation_StockCage.Editor
       Finally
         ' If Abort has been flagged then close the dialog with error
         If _cfg.IsAbortAndClose = True Then
-          Main.MainForm.ScreenCriticalError(_cfg)
+          My.Forms.MainForm.ScreenCriticalError(_cfg)
         End If
       End Try
 
@@ -143,7 +143,7 @@ Namespace StocktakeStockLocation_StockCage.Editor
       Finally
         ' If Abort has been flagged then close the dialog with error
         If _cfg.IsAbortAndClose = True Then
-          Main.MainForm.ScreenCriticalError(_cfg)
+          My.Forms.MainForm.ScreenCriticalError(_cfg)
         End If
       End Try
 
@@ -182,7 +182,7 @@ Namespace StocktakeStockLocation_StockCage.Editor
       Finally
         ' If Abort has been flagged then close the dialog with error
         If _cfg.IsAbortAndClose = True Then
-          Main.MainForm.ScreenCriticalError(_cfg)
+          My.Forms.MainForm.ScreenCriticalError(_cfg)
         End If
       End Try
 
@@ -213,7 +213,7 @@ Namespace StocktakeStockLocation_StockCage.Editor
       Finally
         ' If Abort has been flagged then close the dialog with error
         If _cfg.IsAbortAndClose = True Then
-          Main.MainForm.ScreenCriticalError(_cfg)
+          My.Forms.MainForm.ScreenCriticalError(_cfg)
         End If
       End Try
 
@@ -311,7 +311,7 @@ Namespace StocktakeStockLocation_StockCage.Editor
       Finally
         ' If Abort has been flagged then close the dialog with error
         If _cfg.IsAbortAndClose = True Then
-          Main.MainForm.ScreenCriticalError(_cfg)
+          My.Forms.MainForm.ScreenCriticalError(_cfg)
         End If
       End Try
 

@@ -182,7 +182,7 @@ Namespace StocktakeStockLocation_StockCage.Editor
 				Me.SelectInitialControl()
 
 				If GALROREN.Common.Helpers.APSV.IsRefreshMenuCount Then
-					Call GALROREN.Main.MainForm.RefreshMenuItems()
+					Call My.Forms.MainForm.RefreshMenuItems()
 				End If
 			Catch e As Common.Structures.ScreenDataException
 				SetAbortAndClose(e, e.Message, e.ParameterText, e.UserErrorMessage)

@@ -152,7 +152,7 @@ Public Class Configuration
       ' This is checked in Finally so that the critical-error report runs whichever path left the
       ' Try.
       If IsAbortAndClose Then
-        Main.MainForm.ScreenCriticalError(Me)
+        My.Forms.MainForm.ScreenCriticalError(Me)
       End If
     End Try
 
@@ -225,7 +225,7 @@ Public Class Configuration
       SelectInitialControl()
 
       If Common.Helpers.APSV.IsRefreshMenuCount Then
-        Main.MainForm.RefreshMenuItems()
+        My.Forms.MainForm.RefreshMenuItems()
       End If
 
     Catch ex As Common.Structures.ScreenDataException
@@ -235,7 +235,7 @@ Public Class Configuration
     Finally
       ' Unlike Initialise, the critical-error report here also depends on IsNotValidation.
       If IsAbortAndClose AndAlso IsNotValidation Then
-        Main.MainForm.ScreenCriticalError(Me)
+        My.Forms.MainForm.ScreenCriticalError(Me)
       End If
     End Try
   End Sub

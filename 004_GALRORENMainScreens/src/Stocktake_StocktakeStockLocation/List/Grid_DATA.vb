@@ -240,12 +240,12 @@ Public Class SpawnParameters : Implements RalnoRo.WinForms.Interfaces.ISpawnPara
     ''' <summary>
     '''     Gets or sets whether any spawn parameters are set.
     ''' </summary>
-    Public Property HasSpawnCallValue As Boolean = False
+    Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
 
     ''' <summary>
     '''     Gets or sets whether any visible filter spawn parameters are set.
     ''' </summary>
-    Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+    Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
     ''' <summary>
     '''     Gets or sets the spawn value for the Filter Consignment Client ID field.

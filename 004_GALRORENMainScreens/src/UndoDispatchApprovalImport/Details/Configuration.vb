@@ -40,7 +40,7 @@ Namespace UndoDispatchApprovalImport.Details
         Friend ReadOnly Property Screen()
             Get
                 'Note that ther is no implementing PanelControl for this screen 
-                Return ScreenWindow.ScreenPanel.FindPanelById(Constants.View.CONTENT_PANEL, Nothing)
+                Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing)
             End Get
         End Property
 

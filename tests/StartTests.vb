@@ -1,0 +1,136 @@
+' The program's start (004 MainForm): before the main window shows, it opens the login dialog; the
+' test fills and presses the dialog's own fields and button, against the database and the stand-ins of
+' DatabaseFixture. The window runs its own message loop on a thread of its own (under Xvfb); the test
+' waits on it with bounded waits.
+Imports System.Threading
+Imports System.Windows.Forms
+Imports GALROREN.Main
+Imports RalnoRo.WinForms.Base
+Imports RalnoRo.WinForms.Settings
+Imports Telerik.WinControls.UI
+Imports Xunit
+
+<Collection("database")>
+Public Class StartTests
+
+  Private ReadOnly _db As DatabaseFixture
+
+  Public Sub New(db As DatabaseFixture)
+    _db = db
+  End Sub
+
+  <Fact>
+  Public Sub LoginRefusesAWrongPasswordThenShowsTheMenusOfTheUser()
+    ' The app instance is pointed at the fixture's stand-ins by the program's own settings.
+    Environment.SetEnvironmentVariable("GALROREN_DBSERVER", $"127.0.0.1,{_db.Port}")
+    Environment.SetEnvironmentVariable("GALROREN_SECURITYWEBSERVICEURL", _db.SecurityWebServiceURL)
+    Models.AppInstance.ApplyLocalSettings(MAINFORMSV.AppInstances)
+
+    Dim form As GALROREN.Main.Screens.MainForm = Nothing
+    Dim loaded As New ManualResetEventSlim()
+    Dim loadError As Exception = Nothing
+    ' Show runs OnLoad, which logs in and builds the menus before it returns.
+    Dim ui As New Thread(Sub()
+                           Try
+                             form = New GALROREN.Main.Screens.MainForm()
+                             form.Show()
+                           Catch ex As Exception
+                             loadError = ex
+                           Finally
+                             loaded.Set()
+                           End Try
+                           If loadError Is Nothing Then Application.Run(form)
+                         End Sub) With {.IsBackground = True}
+    ui.SetApartmentState(ApartmentState.STA)
+    ui.Start()
+    Try
+      Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
+      WaitUntil(Function()
+                  dialog = App.MainForm?.CurrentDialog
+                  Return dialog IsNot Nothing AndAlso dialog.IsHandleCreated AndAlso OnUI(Of Boolean)(dialog, Function() dialog.Visible)
+                End Function, "the login dialog")
+      Dim fields = CType(CType(dialog.Configuration, Configuration).Fields, GALROREN.Main.Screens.Login_Instance.Editor.Fields)
+
+      ' Wrong password: the service's message is shown in a message box and the login stays open.
+      LogIn(dialog, fields, "not-the-password")
+      Dim messageBox As Form = Nothing
+      WaitUntil(Function()
+                  messageBox = OnUI(dialog, Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name.Contains("MessageBox")))
+                  Return messageBox IsNot Nothing
+                End Function, "the message box of the wrong password")
+      Assert.Equal("The username or password is incorrect", fields.VerifyLoginResult.ErrorMessage)
+      OnUI(messageBox, Function()
+                         messageBox.Close()
+                         Return True
+                       End Function)
+      WaitUntil(Function() OnUI(Of Boolean)(dialog, Function() Application.OpenForms.Cast(Of Form)().All(Function(f) f IsNot messageBox)), "the message box to close")
+      Assert.Same(dialog, App.MainForm.CurrentDialog)
+      Assert.True(OnUI(Of Boolean)(dialog, Function() dialog.Visible))
+      Assert.False(WFSV.IsUserLoggedIn)
+
+      ' Right password: the dialog closes, the user's session starts and the menus are built from
+      ' the user's permissions (the Admin role may see every item).
+      LogIn(dialog, fields, DatabaseFixture.Password)
+      WaitUntil(Function() loaded.IsSet, "the main window to load")
+      Assert.Null(loadError)
+      Dim items = OnUI(form, Function() MenuItemNames(form.TopMenu))
+      Assert.Equal(DatabaseFixture.User, WFSV.CurrentUser.UserName)
+      Assert.Contains("Asset_List", items)
+      Assert.Contains("DBUser_List", items)
+      Assert.Contains("ChangePassword", items)
+    Finally
+      ' Logged out first, so the window's once-a-minute session check does nothing after the test.
+      WFSV.CurrentUser = Nothing
+      If form IsNot Nothing AndAlso form.IsHandleCreated Then form.BeginInvoke(New Action(AddressOf form.Close))
+      ui.Join(TimeSpan.FromSeconds(10))
+    End Try
+  End Sub
+
+  Private Shared Sub LogIn(dialog As Form, fields As GALROREN.Main.Screens.Login_Instance.Editor.Fields, password As String)
+    OnUI(dialog, Function()
+                   fields.UserNameTextBox.Value = DatabaseFixture.User
+                   fields.PasswordTextBox.Value = password
+                   Return True
+                 End Function)
+    ' Not waited on: the click runs the login, which may open a modal message box.
+    dialog.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
+  End Sub
+
+  ''' <summary>The names of the menu's items, every level.</summary>
+  Private Shared Function MenuItemNames(menu As Control) As List(Of String)
+    Dim names As New List(Of String)
+    Dim add As Action(Of IEnumerable) = Nothing
+    add = Sub(items)
+            For Each item In items.OfType(Of RadMenuItem)()
+              names.Add(item.Name)
+              add(item.Items)
+            Next
+          End Sub
+    For Each radMenu In Descendants(menu).OfType(Of RadMenu)()
+      add(radMenu.Items)
+    Next
+    Return names
+  End Function
+
+  Private Shared Iterator Function Descendants(control As Control) As IEnumerable(Of Control)
+    For Each child As Control In control.Controls
+      Yield child
+      For Each grandChild In Descendants(child)
+        Yield grandChild
+      Next
+    Next
+  End Function
+
+  Private Shared Function OnUI(Of T)(control As Control, f As Func(Of T)) As T
+    Return CType(control.Invoke(f), T)
+  End Function
+
+  Private Shared Sub WaitUntil(condition As Func(Of Boolean), what As String)
+    Dim deadline = DateTime.UtcNow.AddSeconds(60)
+    While Not condition()
+      If DateTime.UtcNow > deadline Then Assert.Fail($"timed out waiting for {what}")
+      Thread.Sleep(100)
+    End While
+  End Sub
+
+End Class
