@@ -953,6 +953,8 @@ Namespace Constants
         End Enum
 
         Public Enum TrafficLight
+            ''' <summary>No traffic light: TrafficLightHelper finds no row and falls back to its neutral colours.</summary>
+            None = 0
             Green = 1
             Amber = 2
             Red = 3

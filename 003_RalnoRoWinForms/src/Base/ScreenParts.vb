@@ -7,6 +7,10 @@ Namespace Base
     Public MustInherit Class CustomMethods
         Protected Sub New()
         End Sub
+
+        ''' <summary>Called by the screen's Configuration as it initialises; a screen with nothing to set up keeps this.</summary>
+        Public Overridable Sub Initialise()
+        End Sub
     End Class
 
     ''' <summary>Base of a screen's BusinessLogic class; the derived class keeps its own Configuration.</summary>

@@ -10,6 +10,8 @@ Namespace ClientInvoice_Manual.Editor
 #Region " Properties "
         Public Property HasSpawnCallValue As Boolean = False Implements ISpawnParameters.HasSpawnCallValue
         Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements ISpawnParameters.HasVisibleFilterSpawnCallValue
+        ''' <summary>Nothing opens the Add form; ClientInvoice.List opens it without one.</summary>
+        Public Property ClientInvoiceID As Integer?
 #End Region
 
     End Class

@@ -100,7 +100,7 @@ Public Class Configuration
 		Dim Permission = WFSV.CurrentUser.SecurityContext.GetPermissionType("Dispatch Order Detail")
 		' Only Denied is blocked here. A denied user gets none of the screen objects built,
 		' because Initialise returns before the Try.
-		If Permission = PermissionType.Denied Then
+		If Permission = Security.PermissionType.Denied Then
 
 			AccessDenied("User has Access Denied permission for {0} Security Group",
 								 "You do not have permission to access to this screen", "Initialise")

@@ -68,10 +68,10 @@ Public Class BusinessLogic
             ' Reset to neutral colours first, so a record without a traffic light does not keep
             ' the previous record's colours.
             .CompositeEventStatusNameTextBox.ForeColor = Nothing
-            .CompositeEventStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(TrafficLightHelper.TrafficTypes.None)
+            .CompositeEventStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(GALROREN.Common.DAL.Constants.Enums.TrafficLight.None)
             If .TrafficLightID.HasValue Then
-                .CompositeEventStatusNameTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(CType(.TrafficLightID.Value, TrafficLightHelper.TrafficTypes))
-                .CompositeEventStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(CType(.TrafficLightID.Value, TrafficLightHelper.TrafficTypes))
+                .CompositeEventStatusNameTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(CType(.TrafficLightID.Value, GALROREN.Common.DAL.Constants.Enums.TrafficLight))
+                .CompositeEventStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(CType(.TrafficLightID.Value, GALROREN.Common.DAL.Constants.Enums.TrafficLight))
             End If
             .CompositeEventStatusNameTextBox.ControlPermissions.ApplyPermissionType()
 
