@@ -4,7 +4,9 @@
 # a running server is left running, tables and seed rows are kept, functions are recreated.
 #
 #   database/setup.sh [--datadir DIR] [--port PORT] [--database NAME] [--user NAME] [--password PW]
-#                     [--security-host HOST] [--security-port PORT] [--service-password PW] [--reset] [--stop]
+#                     [--security-host HOST] [--security-port PORT] [--service-password PW]
+#                     [--smtp-host HOST] [--smtp-port PORT] [--blob-url URL] [--blob-account NAME] [--blob-key KEY]
+#                     [--blob-container NAME] [--reset] [--stop]
 #
 #   --datadir           PostgreSQL data directory, created with initdb when empty (GALROREN_PGDATA,
 #                       default /var/tmp/galroren/pgdata)
@@ -18,6 +20,13 @@
 #                       GALROREN_SECURITY_PORT, default 127.0.0.1 / 54380); kept in Config and RemoteServer 3
 #   --service-password  password of galroren_securityservice, the stand-in's own login
 #                       (GALROREN_SERVICE_PASSWORD, default SecurityService#1)
+#   --smtp-host, --smtp-port
+#                       the SMTP server the e-mails go to (GALROREN_SMTP_HOST / GALROREN_SMTP_PORT, default
+#                       127.0.0.1 / 54325, e.g. python3 -m aiosmtpd); kept in RemoteServer 1, 9, 10 and 13
+#   --blob-url, --blob-account, --blob-key, --blob-container
+#                       the blob storage service (GALROREN_BLOB_URL / _ACCOUNT / _KEY / _CONTAINER, default
+#                       azurite's on 127.0.0.1:10000 with its development account, container galroren);
+#                       kept in RemoteServer 5
 #   --reset             drop the database first and build it again
 #   --stop              stop the server of --datadir and exit
 #
@@ -33,6 +42,12 @@ APP_PASSWORD="${GALROREN_PASSWORD:-Galroren#2024}"
 SECURITY_HOST="${GALROREN_SECURITY_HOST:-127.0.0.1}"
 SECURITY_PORT="${GALROREN_SECURITY_PORT:-54380}"
 SERVICE_PASSWORD="${GALROREN_SERVICE_PASSWORD:-SecurityService#1}"
+SMTP_HOST="${GALROREN_SMTP_HOST:-127.0.0.1}"
+SMTP_PORT="${GALROREN_SMTP_PORT:-54325}"
+BLOB_URL="${GALROREN_BLOB_URL:-http://127.0.0.1:10000/devstoreaccount1}"
+BLOB_ACCOUNT="${GALROREN_BLOB_ACCOUNT:-devstoreaccount1}"
+BLOB_KEY="${GALROREN_BLOB_KEY:-Eby8vdM02xNOcqFlqUwJPLlmEtlCDXJ1OUzFT50uSRZ6IFsuFq2UVErCz4I6tq/K1SZFPTOtr/KBHBeksoGMGw==}"
+BLOB_CONTAINER="${GALROREN_BLOB_CONTAINER:-galroren}"
 RESET=0
 STOP=0
 
@@ -46,9 +61,15 @@ while [ $# -gt 0 ]; do
         --security-host) SECURITY_HOST="$2"; shift 2 ;;
         --security-port) SECURITY_PORT="$2"; shift 2 ;;
         --service-password) SERVICE_PASSWORD="$2"; shift 2 ;;
+        --smtp-host) SMTP_HOST="$2"; shift 2 ;;
+        --smtp-port) SMTP_PORT="$2"; shift 2 ;;
+        --blob-url) BLOB_URL="$2"; shift 2 ;;
+        --blob-account) BLOB_ACCOUNT="$2"; shift 2 ;;
+        --blob-key) BLOB_KEY="$2"; shift 2 ;;
+        --blob-container) BLOB_CONTAINER="$2"; shift 2 ;;
         --reset) RESET=1; shift ;;
         --stop) STOP=1; shift ;;
-        -h|--help) sed -n '2,27p' "$0"; exit 0 ;;
+        -h|--help) sed -n '2,33p' "$0"; exit 0 ;;
         *) echo "setup.sh: unknown option $1" >&2; exit 2 ;;
     esac
 done
@@ -155,6 +176,8 @@ SQL_FILES=()
 for f in "$HERE"/sql/*.sql; do SQL_FILES+=(-f "$f"); done
 psql_su -d "$DATABASE" -1 -v app_user="$APP_USER" -v app_display_name="Administrator" \
         -v security_host="$SECURITY_HOST" -v security_port="$SECURITY_PORT" \
+        -v smtp_host="$SMTP_HOST" -v smtp_port="$SMTP_PORT" -v blob_url="$BLOB_URL" \
+        -v blob_account="$BLOB_ACCOUNT" -v blob_key="$BLOB_KEY" -v blob_container="$BLOB_CONTAINER" \
         -c "SET client_min_messages = warning" -c "SET ROLE galroren_dbo" "${SQL_FILES[@]}" \
         -f - <<'SQL'
 GRANT USAGE ON SCHEMA dbo TO galroren_users;

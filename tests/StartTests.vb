@@ -1,7 +1,7 @@
 ' The program's start (004 MainForm): before the main window shows, it opens the login dialog; the
 ' test fills and presses the dialog's own fields and button, against the database and the stand-ins of
-' DatabaseFixture. The window runs its own message loop on a thread of its own (under Xvfb); the test
-' waits on it with bounded waits.
+' DatabaseFixture; then a menu item opens its screen in the dock. The window runs its own message loop
+' on a thread of its own (under Xvfb); the test waits on it with bounded waits.
 Imports System.Threading
 Imports System.Windows.Forms
 Imports GALROREN.Main
@@ -20,7 +20,7 @@ Public Class StartTests
   End Sub
 
   <Fact>
-  Public Sub LoginRefusesAWrongPasswordThenShowsTheMenusOfTheUser()
+  Public Sub LoginRefusesAWrongPasswordThenShowsTheMenusOfTheUserWhichOpenTheirScreens()
     ' The app instance is pointed at the fixture's stand-ins by the program's own settings.
     Environment.SetEnvironmentVariable("GALROREN_DBSERVER", $"127.0.0.1,{_db.Port}")
     Environment.SetEnvironmentVariable("GALROREN_SECURITYWEBSERVICEURL", _db.SecurityWebServiceURL)
@@ -78,6 +78,26 @@ Public Class StartTests
       Assert.Contains("Asset_List", items)
       Assert.Contains("DBUser_List", items)
       Assert.Contains("ChangePassword", items)
+
+      ' A menu item whose screen is in the build opens it in the screen dock, its grid showing the
+      ' rows the program saved through its own data layer.
+      Dim name = "Manufacturer " & Guid.NewGuid().ToString("N").Substring(0, 8)
+      Assert.True(GALROREN.Common.Helpers.APSV.DataLayer.Manufacturer.Save(Nothing, name, "made by the test", Nothing, Nothing).Success)
+      OnUI(form, Function()
+                   FindMenuItem(form.TopMenu, "Manufacturer_List").PerformClick()
+                   Return True
+                 End Function)
+      Dim grid As RalnoRo.WinForms.Controls.Grids.Grid = Nothing
+      WaitUntil(Function() OnUI(form, Function()
+                                        Dim window = TryCast(form.ScreenDock.DockWindows("GALROREN.Main.Screens.Manufacturer.List.Configuration"), RalnoRo.WinForms.Layout.Screens.ScreenWindow)
+                                        If window Is Nothing OrElse form.ScreenDock.ActiveWindow IsNot window Then Return False
+                                        grid = CType(CType(window.Configuration, Configuration).Fields, GALROREN.Main.Screens.Manufacturer.List.Fields).Grid
+                                        Return grid.Data IsNot Nothing
+                                      End Function), "the Manufacturers screen in the dock")
+      Assert.Null(App.MainForm.CurrentDialog)
+      Dim names = OnUI(form, Function() grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME)).ToList())
+      Assert.Contains(name, names)
+      Assert.True(OnUI(Of Boolean)(form, Function() grid.Visible AndAlso grid.Width > 0 AndAlso grid.Height > 0))
     Finally
       ' Logged out first, so the window's once-a-minute session check does nothing after the test.
       WFSV.CurrentUser = Nothing
@@ -95,6 +115,19 @@ Public Class StartTests
     ' Not waited on: the click runs the login, which may open a modal message box.
     dialog.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
   End Sub
+
+  Private Shared Function FindMenuItem(menu As Control, name As String) As RadMenuItem
+    Dim find As Func(Of IEnumerable, RadMenuItem) = Nothing
+    find = Function(items)
+             For Each item In items.OfType(Of RadMenuItem)()
+               If item.Name = name Then Return item
+               Dim child = find(item.Items)
+               If child IsNot Nothing Then Return child
+             Next
+             Return Nothing
+           End Function
+    Return Descendants(menu).OfType(Of RadMenu)().Select(Function(m) find(m.Items)).First(Function(i) i IsNot Nothing)
+  End Function
 
   ''' <summary>The names of the menu's items, every level.</summary>
   Private Shared Function MenuItemNames(menu As Control) As List(Of String)

@@ -54,3 +54,21 @@ UPDATE dbo.Config SET SecurityWebServiceURL = 'http://' || :'security_host' || '
 -- MainForm.StartSession reads the config row's AppInstanceID; the database GALROREN_THN is the THN
 -- instance (Enums.DBAppInstance.THN = 2).
 UPDATE dbo.Config SET AppInstanceID = 2 WHERE AppInstanceID IS NULL;
+
+-- Remote servers 1 MainEmail, 9 ForeignAssetEmail, 10 RepatAssetEmail and 13 ClientInvoiceEmail: the SMTP
+-- server EmailHelper sends through (USERNAME is the sender's address; no LOGINPASSWORD, no log-in), and
+-- 5 BlobStorage: the blob service BlobStorageHelper stores files in (SERVERNAME the service URL, USERNAME the
+-- account, LOGINPASSWORD its key, ROOTFOLDER the container). setup.sh keeps them pointed at --smtp-host/
+-- --smtp-port and --blob-url/--blob-account/--blob-key/--blob-container (this machine's aiosmtpd and azurite).
+INSERT INTO dbo.RemoteServerType (ServerTypeID, ServerTypeName) VALUES (2, 'Blob'), (3, 'Email')
+ON CONFLICT (ServerTypeID) DO NOTHING;
+INSERT INTO dbo.RemoteServer (RemoteServerID, ServerTypeID, AdminName, DisplayName, ServerName, Port, IsSecure, UserName, IsSystem)
+VALUES (1, 3, 'MainEmail', 'GALROREN', :'smtp_host', (:'smtp_port')::integer, false, 'galroren@localhost', true),
+       (9, 3, 'ForeignAssetEmail', 'GALROREN Foreign Assets', :'smtp_host', (:'smtp_port')::integer, false, 'foreignassets@localhost', true),
+       (10, 3, 'RepatAssetEmail', 'GALROREN Repatriation', :'smtp_host', (:'smtp_port')::integer, false, 'repatriation@localhost', true),
+       (13, 3, 'ClientInvoiceEmail', 'GALROREN Invoicing', :'smtp_host', (:'smtp_port')::integer, false, 'invoicing@localhost', true)
+ON CONFLICT (RemoteServerID) DO UPDATE SET ServerName = EXCLUDED.ServerName, Port = EXCLUDED.Port;
+INSERT INTO dbo.RemoteServer (RemoteServerID, ServerTypeID, AdminName, DisplayName, ServerName, IsSecure, UserName, LoginPassword, RootFolder, IsSystem)
+VALUES (5, 2, 'BlobStorage', 'Blob Storage', :'blob_url', false, :'blob_account', :'blob_key', :'blob_container', true)
+ON CONFLICT (RemoteServerID) DO UPDATE SET ServerName = EXCLUDED.ServerName, UserName = EXCLUDED.UserName,
+    LoginPassword = EXCLUDED.LoginPassword, RootFolder = EXCLUDED.RootFolder;

@@ -6214,18 +6214,6 @@ RETURNS SETOF dbo."usp_getfileref_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/FileRef
-CREATE FUNCTION dbo."usp_savefileref"("filechecksum" text DEFAULT NULL, "fileextension" text DEFAULT NULL, "filename" text DEFAULT NULL, INOUT "filerefid" integer DEFAULT NULL, "filesubtypeid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL, "filesizemb" numeric DEFAULT NULL, "clientid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $4 IS NULL OR $4 = 0 THEN
-        INSERT INTO dbo."fileref" AS t ("filechecksum", "fileextension", "filename", "filesubtypeid", "webuid", "filesizemb", "clientid") VALUES ($1, $2, $3, $5, $6, $7, $8) RETURNING t."filerefid" INTO "usp_savefileref"."filerefid";
-    ELSE
-        UPDATE dbo."fileref" AS t SET "filechecksum" = $1, "fileextension" = $2, "filename" = $3, "filesubtypeid" = $5, "webuid" = $6, "filesizemb" = $7, "clientid" = $8 WHERE t."filerefid" = $4;
-    END IF;
-END $$;
-
--- Silos/FileRef
 CREATE FUNCTION dbo."usp_deletefileref"("filerefid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -10425,36 +10413,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_receivedasset_reportlist_row" LANGUAGE 
     WHERE ($1 IS NULL OR t."salesorderid" = $1)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_RepatAllOwnerEmailList
-CREATE TYPE dbo."usp_getsalesorderline_repatallowneremaillist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "labelclientname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "salesorderlineid" integer, "salesorderno" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatallowneremaillist"()
-RETURNS SETOF dbo."usp_getsalesorderline_repatallowneremaillist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."badgeclientname",
-           t."compositedeliverydate",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."labelclientname",
-           t."manufacturername",
-           t."manufacturerserialno",
-           t."manufactureyear",
-           t."moduleserialno",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."salesorderlineid",
-           t."salesorderno"
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_RepatAllOwnerEmailSent
-CREATE FUNCTION dbo."usp_processsalesorderline_repatallowneremailsent"("salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_RepatAllOwnerEmailSent', "usp_processsalesorderline_repatallowneremailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderLine_RepatAssetActionList
 CREATE TYPE dbo."usp_getsalesorderline_repatassetactionlist_row" AS ("assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "ownerclientname" text, "repatassetactionid" integer, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "repatassetdecisionname" text);

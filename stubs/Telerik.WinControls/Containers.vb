@@ -323,7 +323,8 @@ Namespace Telerik.WinControls.UI
         Public Property Orientation As Orientation = Orientation.Vertical
 
         Protected Overrides Sub OnLayout(levent As LayoutEventArgs)
-            Dim visiblePanels = SplitPanels.Where(Function(p) p.Visible).ToList()
+            ' Before the form shows, every panel reads as hidden; all are laid out then.
+            Dim visiblePanels = SplitPanels.Where(Function(p) p.Visible OrElse Not Visible).ToList()
             If visiblePanels.Count = 0 Then Exit Sub
             Dim client = DisplayRectangle
             Dim fixedTotal = 0

@@ -195,9 +195,11 @@ Namespace Controls.Grids
             If column Is Nothing Then Exit Sub
             column.data = data
             column.DataSource = data
+            ' The column's own value and display members where it names them, else the first two data columns.
+            Dim gridColumn = FindColumn(columnName)
             If data IsNot Nothing AndAlso data.Columns.Count >= 2 Then
-                column.ValueMember = data.Columns(0).ColumnName
-                column.DisplayMember = data.Columns(1).ColumnName
+                column.ValueMember = If(gridColumn?.ValueMember, data.Columns(0).ColumnName)
+                column.DisplayMember = If(gridColumn?.DisplayMember, data.Columns(1).ColumnName)
             End If
             TelerikGrid.BuildColumns()
         End Sub
@@ -213,6 +215,8 @@ Namespace Controls.Grids
             If Settings.WFSV.IsSuppressEvents Then Exit Sub
             IsDirty = True
             Dim row = New GridRow(Me, e.RowIndex)
+            ' The screens save the rows whose COLUMN_HASCHANGED flag is set.
+            If row.DataRow IsNot Nothing AndAlso row.DataRow.Table.Columns.Contains("COLUMN_HASCHANGED") Then row.Value("COLUMN_HASCHANGED") = True
             RaiseEvent CellValueChanged(Me, FindColumn(e.ColumnName), row)
             RaiseEvent GridChanged(Me, row)
         End Sub

@@ -220,18 +220,24 @@ Namespace Controls.Grids
     Public Class GridColumn
         Inherits GridPermissionable
 
+        ' The screens' argument order: name, type, caption, width, pin, permission, four flags (bound to
+        ' data, data action, unique, required), max length, min and max value, security group, summary
+        ' type and format, a flag, the new row's value, alignment, combo value and display members,
+        ' drop-down menu items, display and export formats, the column that enables the cell.
         Public Sub New(columnName As String, columnType As ColumnType, Optional caption As String = Nothing, Optional width As Integer? = Nothing,
                        Optional pinnedPosition As PinnedColumnPosition = PinnedColumnPosition.None, Optional designPermissionType As PermissionType? = Nothing,
-                       Optional isRequired As Boolean = False, Optional isDataAction As Boolean = False, Optional isMultiline As Boolean = False,
-                       Optional isSortable As Boolean = False, Optional maxLength As Integer? = Nothing, Optional formatString As String = Nothing,
-                       Optional ruleColumn As String = Nothing, Optional securityGroup As String = Nothing,
+                       Optional isDataBound As Boolean = False, Optional isDataAction As Boolean = False, Optional isUnique As Boolean = False,
+                       Optional isRequired As Boolean = False, Optional maxLength As Integer? = Nothing, Optional minValue As Object = Nothing,
+                       Optional maxValue As Object = Nothing, Optional securityGroup As String = Nothing,
                        Optional summaryType As ColumnSummaryType = ColumnSummaryType.None, Optional summaryFormat As String = Nothing,
-                       Optional isHiddenWhenEmpty As Boolean = False, Optional buttonName As String = Nothing,
+                       Optional isHiddenWhenEmpty As Boolean = False, Optional defaultValue As Object = Nothing,
                        Optional textAlignment As ContentAlignment = ContentAlignment.MiddleLeft,
-                       Optional minWidth As Object = Nothing, Optional isDataBound As Object = Nothing, Optional controlPermissionsSecurityGroup As String = Nothing,
+                       Optional valueMember As String = Nothing, Optional displayMember As String = Nothing,
+                       Optional dropDownButtonMenuItems As List(Of DropDownButtonMenuItem) = Nothing,
+                       Optional formatString As String = Nothing, Optional exportFormatString As String = Nothing, Optional enableColumn As GridColumn = Nothing,
+                       Optional minWidth As Object = Nothing, Optional controlPermissionsSecurityGroup As String = Nothing,
                        Optional permissionType As PermissionType? = Nothing, Optional summaryFormatString As String = Nothing, Optional defaultCellStyleFormat As String = Nothing,
-                       Optional alignment As ContentAlignment? = Nothing, Optional canChange As Object = Nothing, Optional exportFormatString As String = Nothing,
-                       Optional enableColumn As Object = Nothing)
+                       Optional alignment As ContentAlignment? = Nothing, Optional canChange As Object = Nothing, Optional ruleColumn As String = Nothing)
             Me.ColumnName = columnName
             Me.ColumnType = columnType
             Me.Caption = caption
@@ -245,8 +251,11 @@ Namespace Controls.Grids
             Me.RuleColumn = ruleColumn
             Me.SummaryType = summaryType
             Me.SummaryFormat = If(summaryFormat, summaryFormatString)
-            Me.ButtonName = buttonName
+            Me.ButtonName = columnName
             Me.TextAlignment = If(alignment, textAlignment)
+            Me.ValueMember = valueMember
+            Me.DisplayMember = displayMember
+            If dropDownButtonMenuItems IsNot Nothing Then Me.DropDownButtonMenuItems.AddRange(dropDownButtonMenuItems)
             If minWidth IsNot Nothing Then Me.MinWidth = CInt(minWidth)
             If designPermissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = designPermissionType.Value
             If permissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = permissionType.Value
@@ -273,6 +282,9 @@ Namespace Controls.Grids
         Public Property MinWidth As Integer?
         Public Property ButtonName As String
         Public Property TextAlignment As ContentAlignment
+        ''' <summary>The combo column's choices: the data column of the value and the one shown.</summary>
+        Public Property ValueMember As String
+        Public Property DisplayMember As String
         Public ReadOnly Property DropDownButtonMenuItems As New List(Of DropDownButtonMenuItem)
 
         ''' <summary>The screens name a column by its GridColumn where a column name is asked (row values, combo data).</summary>

@@ -1,5 +1,4 @@
 Imports GALROREN.Common.DAL.Framework
-Imports AddressCls = GALROREN.Common.Helpers.APSV.DataLayer.Address
 
 Namespace Address.Editor
 
@@ -15,7 +14,7 @@ Namespace Address.Editor
         Function IsValid() As Boolean
             If CacheItem Is Nothing Then
                 Return False
-            ElseIf Not AddressCls.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now Then
+            ElseIf Not GALROREN.Common.Helpers.APSV.DataLayer.Address.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now Then
                 ' Clearing the item makes later calls fail at the Nothing check without another
                 ' lookup.
                 CacheItem = Nothing

@@ -216,7 +216,7 @@ Namespace Asset.Details
           ' F7 and F8 move focus between controls. F12 and F11 only focus Save or Cancel on the
           ' current tab without pressing them.
           If e.KeyCode = Keys.F7 Then ' F7
-            _cfg.SelectNextControl(_cfg.Screen.ActiveControl)
+            _cfg.SelectNextControl(_cfg.Screen.ActiveControl, True)
           ElseIf e.KeyCode = Keys.F8 Then ' F8
             _cfg.SelectNextControl(_cfg.Screen.ActiveControl, True)
           ElseIf e.KeyCode = Keys.F12 Then ' F12 Save

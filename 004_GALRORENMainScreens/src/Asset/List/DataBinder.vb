@@ -369,8 +369,8 @@ Public Class DataBinder
 
             .ManufacturerIDFilterComboBox.Initialize(
                 FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data,
-                Manufacturer.Fields.MANUFACTURERID,
-                Manufacturer.Fields.MANUFACTURERNAME
+                GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERID,
+                GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME
             )
 
             ' We need to handle any cascading filters, if required
@@ -455,8 +455,8 @@ Public Class DataBinder
 
             .ReturnReasonIDFilterComboBox.Initialize(
                 FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM.Data,
-                ReturnReason.Fields.RETURNREASONID,
-                ReturnReason.Fields.RETURNREASONNAME
+                GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONID,
+                GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME
             )
 
             ' Load APSV Filter ComboBox Data Providers

@@ -249,7 +249,7 @@ Public Class BusinessLogic
     App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
     ' Focus goes to the first control of the content panel. This assumes that panel is a
     ' TableLayoutPanel with at least one control.
-    _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0))
+    _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
   End Sub
 
   Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)

@@ -247,7 +247,7 @@ Public Overrides Sub Refresh()
 
         Select Case Me.Fields.Tabs.SelectedTab
             Case "AssetPreCheckIn"
-                If MyBase.IsContentShowing Then _businessLogic.RefreshGrids_AssetPreCheckInTab()
+                If MyBase.IsContentShowing Then _businessLogic.RefreshGrids_AssetPreCheckInTab(Nothing, Nothing)
                 ' Exits inside the Try, so the Finally block below still reports the error.
                 If MyBase.IsAbortAndClose Then Exit Sub
                 _businessLogic.AssetPreCheckIn_RefreshControlPermissions()

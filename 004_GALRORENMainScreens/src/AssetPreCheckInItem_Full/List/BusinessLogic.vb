@@ -108,7 +108,7 @@ Namespace AssetPreCheckInItem_Full.List
 						' Width is compared with Nothing, which for a numeric width means zero; a
 						' zero-width expanded filter column counts as collapsed, so F4 highlights
 						' the expand button, otherwise the collapse button.
-						If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = Nothing Then
+						If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = Nothing Then
 							.Fields.FilterPanelExpandButton.Highlight()
 						Else
 							.Fields.FilterPanelCollapseButton.Highlight()
@@ -322,7 +322,7 @@ Namespace AssetPreCheckInItem_Full.List
 
 			' The content panel found by this id must be a TableLayoutPanel with at least one
 			' control, or the cast or the index fails.
-			_cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0))
+			_cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
 
 		End Sub
 

@@ -244,7 +244,7 @@ Public Class Configuration
             Select Case Me.Fields.Tabs.SelectedTab
                 Case Fields.MainTab.Key
                     If Me.IsContentShowing Then
-                        _BusinessLogic.RefreshGrids_MainTab()
+                        _BusinessLogic.RefreshGrids_MainTab(Nothing, Nothing)
                     End If
                     ' The grid refresh can flag an abort, and the rest of the refresh is skipped
                     ' when it does.

@@ -162,13 +162,13 @@ Namespace AssetServiceItem.Editor
 
 				' Each value is read only when there is an item ID, because SCREENDATA.CacheItem
 				' is Nothing otherwise.
-				If .AssetServiceItemID.HasValue Then .AssetSerialNo = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(AssetServiceItem.Fields.ASSETSERIALNO, True), String)
-				If .AssetServiceItemID.HasValue Then .CompositeTrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(AssetServiceItem.Fields.COMPOSITETRAFFICLIGHTID, True)
-				If .AssetServiceItemID.HasValue Then .HasSoftwareCode = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.HASSOFTWARECODE, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsAllSIMRecoveryOrReplacement = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISALLSIMRECOVERYORREPLACEMENT, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsAutoDestructionApprovedOnCriticalFail = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISAUTODESTRUCTIONAPPROVEDONCRITICALFAIL, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsCannibaliseParts = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISCANNIBALISEPARTS, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsCannibalisePartsReq = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISCANNIBALISEPARTSREQ, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .AssetSerialNo = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ASSETSERIALNO, True), String)
+				If .AssetServiceItemID.HasValue Then .CompositeTrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.COMPOSITETRAFFICLIGHTID, True)
+				If .AssetServiceItemID.HasValue Then .HasSoftwareCode = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.HASSOFTWARECODE, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsAllSIMRecoveryOrReplacement = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISALLSIMRECOVERYORREPLACEMENT, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsAutoDestructionApprovedOnCriticalFail = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISAUTODESTRUCTIONAPPROVEDONCRITICALFAIL, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsCannibaliseParts = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISCANNIBALISEPARTS, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsCannibalisePartsReq = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISCANNIBALISEPARTSREQ, True), Boolean?)
 				' The asterisk marks the field as required. This runs even with no item ID. A
 				' False or Nothing flag falls to Case Else, so the caption is reset without the
 				' asterisk.
@@ -176,39 +176,39 @@ Namespace AssetServiceItem.Editor
 					Case True : .CannibalisePartsYNAnswerIDComboBox_Label.Caption = "Cannibalise Parts?: *"
 					Case Else : .CannibalisePartsYNAnswerIDComboBox_Label.Caption = "Cannibalise Parts?: "
 				End Select
-				If .AssetServiceItemID.HasValue Then .IsCompositeCriticalFail = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISCOMPOSITECRITICALFAIL, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsCriticalFail = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISCRITICALFAIL, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsDestructionApproved = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISDESTRUCTIONAPPROVED, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsDispatchApproved = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISDISPATCHAPPROVED, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsFail = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISFAIL, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsNotSIMRecoveryOrReplacement = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISNOTSIMRECOVERYORREPLACEMENT, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsPass = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISPASS, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsProcessed = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISPROCESSED, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsProcessingLocked = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISPROCESSINGLOCKED, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsRepairable = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISREPAIRABLE, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsSIMIMEINoReq = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISSIMIMEINOREQ, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsCompositeCriticalFail = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISCOMPOSITECRITICALFAIL, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsCriticalFail = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISCRITICALFAIL, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsDestructionApproved = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISDESTRUCTIONAPPROVED, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsDispatchApproved = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISDISPATCHAPPROVED, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsFail = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISFAIL, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsNotSIMRecoveryOrReplacement = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISNOTSIMRECOVERYORREPLACEMENT, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsPass = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISPASS, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsProcessed = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISPROCESSED, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsProcessingLocked = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISPROCESSINGLOCKED, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsRepairable = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISREPAIRABLE, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsSIMIMEINoReq = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISSIMIMEINOREQ, True), Boolean?)
 				' Same rule as the cannibalise caption: only a True flag adds the asterisk.
 				Select Case .IsSIMIMEINoReq
 					Case True : .SIMIMEINoTextBox_Label.Caption = "SIM IMEI No: *"
 					Case Else : .SIMIMEINoTextBox_Label.Caption = "SIM IMEI No: "
 				End Select
-				If .AssetServiceItemID.HasValue Then .IsTestResultDiff = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISTESTRESULTDIFF, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .IsTransferred = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(AssetServiceItem.Fields.ISTRANSFERRED, True), Boolean?)
-				If .AssetServiceItemID.HasValue Then .NextAssetServiceItemID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(AssetServiceItem.Fields.NEXTASSETSERVICEITEMID, True)
-				If .AssetServiceItemID.HasValue Then .PrevAssetServiceItemID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(AssetServiceItem.Fields.PREVASSETSERVICEITEMID, True)
-				If .AssetServiceItemID.HasValue Then .SalesOrderID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(AssetServiceItem.Fields.SALESORDERID, True)
-				If .AssetServiceItemID.HasValue Then .SalesOrderLineID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(AssetServiceItem.Fields.SALESORDERLINEID, True)
-				If .AssetServiceItemID.HasValue Then .ServiceItemID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(AssetServiceItem.Fields.SERVICEITEMID, True)
-				If .AssetServiceItemID.HasValue Then .SubsequentProcessedItemCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(AssetServiceItem.Fields.SUBSEQUENTPROCESSEDITEMCOUNT, True)
-				If .AssetServiceItemID.HasValue Then .AssetServiceItemStatusNameTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(AssetServiceItem.Fields.ASSETSERVICEITEMSTATUSNAME, True), String)
+				If .AssetServiceItemID.HasValue Then .IsTestResultDiff = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISTESTRESULTDIFF, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .IsTransferred = CType(SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ISTRANSFERRED, True), Boolean?)
+				If .AssetServiceItemID.HasValue Then .NextAssetServiceItemID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.NEXTASSETSERVICEITEMID, True)
+				If .AssetServiceItemID.HasValue Then .PrevAssetServiceItemID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.PREVASSETSERVICEITEMID, True)
+				If .AssetServiceItemID.HasValue Then .SalesOrderID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SALESORDERID, True)
+				If .AssetServiceItemID.HasValue Then .SalesOrderLineID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SALESORDERLINEID, True)
+				If .AssetServiceItemID.HasValue Then .ServiceItemID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SERVICEITEMID, True)
+				If .AssetServiceItemID.HasValue Then .SubsequentProcessedItemCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SUBSEQUENTPROCESSEDITEMCOUNT, True)
+				If .AssetServiceItemID.HasValue Then .AssetServiceItemStatusNameTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.ASSETSERVICEITEMSTATUSNAME, True), String)
 
 				' The list is loaded before SelectedValue is set below, so the stored answer ID
 				' has an entry to match.
 				SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM = YNAnswer_YesNo.Get()
 				If Not SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM.Success Then Throw New ScreenDataException(SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM)
 				.CannibalisePartsYNAnswerIDComboBox.Initialize(SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM.Data, YNAnswer_YesNo.Fields.YNANSWERID, YNAnswer_YesNo.Fields.YNANSWERNAME)
-				If .AssetServiceItemID.HasValue Then .CannibalisePartsYNAnswerIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(AssetServiceItem.Fields.CANNIBALISEPARTSYNANSWERID, True)
-				If .AssetServiceItemID.HasValue Then .CompositeFailureCodeTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(AssetServiceItem.Fields.COMPOSITEFAILURECODE, True), String)
+				If .AssetServiceItemID.HasValue Then .CannibalisePartsYNAnswerIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.CANNIBALISEPARTSYNANSWERID, True)
+				If .AssetServiceItemID.HasValue Then .CompositeFailureCodeTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.COMPOSITEFAILURECODE, True), String)
 				' Events are suppressed here, so the box's own handlers do not fire. Without an
 				' item ID, any value already in the box is run through CalcProcessed directly and
 				' its message is shown. The two test result boxes below follow the same pattern.
@@ -216,13 +216,13 @@ Namespace AssetServiceItem.Editor
 					_cfg.CustomMethodResult = _cfg.CustomMethods.CalcProcessed(.CompositeFailureCodeTextBox)
 					If _cfg.CustomMethodResult.HasMessage Then MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage, False)
 				End If
-				If .AssetServiceItemID.HasValue Then .NotesTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(AssetServiceItem.Fields.NOTES, True), String)
-				If .AssetServiceItemID.HasValue Then .PostTestResultTextTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(AssetServiceItem.Fields.POSTTESTRESULTTEXT, True), String)
+				If .AssetServiceItemID.HasValue Then .NotesTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.NOTES, True), String)
+				If .AssetServiceItemID.HasValue Then .PostTestResultTextTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.POSTTESTRESULTTEXT, True), String)
 				If Not .AssetServiceItemID.HasValue AndAlso .PostTestResultTextTextBox.Value IsNot Nothing Then
 					_cfg.CustomMethodResult = _cfg.CustomMethods.CalcProcessed(.PostTestResultTextTextBox)
 					If _cfg.CustomMethodResult.HasMessage Then MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage, False)
 				End If
-				If .AssetServiceItemID.HasValue Then .PreTestResultTextTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(AssetServiceItem.Fields.PRETESTRESULTTEXT, True), String)
+				If .AssetServiceItemID.HasValue Then .PreTestResultTextTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.PRETESTRESULTTEXT, True), String)
 				If Not .AssetServiceItemID.HasValue AndAlso .PreTestResultTextTextBox.Value IsNot Nothing Then
 					_cfg.CustomMethodResult = _cfg.CustomMethods.CalcProcessed(.PreTestResultTextTextBox)
 					If _cfg.CustomMethodResult.HasMessage Then MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage, False)
@@ -233,10 +233,10 @@ Namespace AssetServiceItem.Editor
 				SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM = YNAnswer_PassFail.Get()
 				If Not SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM.Success Then Throw New ScreenDataException(SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM)
 				.RepairSuccessYNAnswerIDComboBox.Initialize(SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM.Data, YNAnswer_PassFail.Fields.YNANSWERID, YNAnswer_PassFail.Fields.YNANSWERNAME)
-				If .AssetServiceItemID.HasValue Then .RepairSuccessYNAnswerIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(AssetServiceItem.Fields.REPAIRSUCCESSYNANSWERID, True)
-				If .AssetServiceItemID.HasValue Then .ServiceItemFullNameTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(AssetServiceItem.Fields.SERVICEITEMFULLNAME, True), String)
-				If .AssetServiceItemID.HasValue Then .SIMIMEINoTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(AssetServiceItem.Fields.SIMIMEINO, True), String)
-				If .AssetServiceItemID.HasValue Then .SoftwareCodeTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(AssetServiceItem.Fields.SOFTWARECODE, True), String)
+				If .AssetServiceItemID.HasValue Then .RepairSuccessYNAnswerIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.REPAIRSUCCESSYNANSWERID, True)
+				If .AssetServiceItemID.HasValue Then .ServiceItemFullNameTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SERVICEITEMFULLNAME, True), String)
+				If .AssetServiceItemID.HasValue Then .SIMIMEINoTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SIMIMEINO, True), String)
+				If .AssetServiceItemID.HasValue Then .SoftwareCodeTextBox.Value = CType(SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.SOFTWARECODE, True), String)
 
 				' IsDirty is cleared last so the values just loaded are not treated as unsaved
 				' edits.

@@ -94,7 +94,7 @@ Namespace AssetServiceItem_CodeAndFailure.List
                            ' A zero-width expanded filter panel means it is collapsed, so F4
                            ' highlights the expand button; otherwise it highlights the collapse
                            ' button.
-                           If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                           If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                                .Fields.FilterPanelExpandButton.Highlight()
                            Else
                                .Fields.FilterPanelCollapseButton.Highlight()
@@ -242,7 +242,7 @@ Namespace AssetServiceItem_CodeAndFailure.List
                App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
                ' Focus moves to the first child control of the content panel, so that panel must
                ' hold at least one control.
-               _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).Controls(0), Control))
+               _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), Control), True)
            End Sub
            Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
                App.MainForm.ExpandFilterPanel(_cfg.IsContentShowing)

@@ -272,7 +272,7 @@ Namespace AssetServiceItem_CodeAndFailure.List
                     Case "Grid"
 
                         If IsContentShowing Then
-                            BusinessLogic.RefreshGrids_GridTab()
+                            BusinessLogic.RefreshGrids_GridTab(Nothing, Nothing)
                         End If
 
                         ' An abort raised during the grid load ends the refresh here, and the

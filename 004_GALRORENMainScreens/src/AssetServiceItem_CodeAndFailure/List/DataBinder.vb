@@ -88,7 +88,7 @@ Namespace AssetServiceItem_CodeAndFailure.List
                         ' branch and are added as new rows.
                         If match_AssetServiceItemID > 0 Then
 
-                            Dim gridDataRow As IEnumerable(Of DataRow) = From row As DataRow In df.Rows Where row.Field(Of Integer?)(Fields.Grid_Columns.AssetServiceItemID.ColumnName) = match_AssetServiceItemID Select row
+                            Dim gridDataRow As IEnumerable(Of DataRow) = From row As DataRow In df.AsEnumerable() Where row.Field(Of Integer?)(Fields.Grid_Columns.AssetServiceItemID.ColumnName) = match_AssetServiceItemID Select row
 
                             If Not gridDataRow.Any Then
                                 Dim rowErrorText As String = dr.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)

@@ -176,14 +176,14 @@ Public Class Configuration : Inherits RalnoRo.WinForms.Base.Configuration
       IsContentShowing = True
 
       If IsContentShowing Then
-          _businessLogic.RefreshGrids_MainTab()
+          _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
       End If
 
 
       ' Grid loading can set the abort flag. Permissions and header text are skipped in that case.
       If IsAbortAndClose Then Exit Try
 
-      _businessLogic.Main_RefreshControlPermissions()
+      _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
 
       '------------------------------------------------------------------------------------------------

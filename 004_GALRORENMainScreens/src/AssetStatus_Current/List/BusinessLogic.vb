@@ -103,7 +103,7 @@ Public Class BusinessLogic
 				'filter button
 				If e.KeyCode = Keys.F4 Then
 
-					Dim _filterPanelWidth As Single = App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width
+					Dim _filterPanelWidth As Single = App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width
 
 					' A width of 0 means the filter panel is collapsed, so F4 triggers expand;
 					' otherwise it triggers collapse.
@@ -329,7 +329,7 @@ Public Class BusinessLogic
 		App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 		' Focus moves to the first control of the content panel so it does not stay on a control
 		' in the collapsed filter panel.
-		_cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).Controls(0), Control), True)
+		_cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), Control), True)
 	End Sub
 
 	Public Sub ExpandFilterButton_Click(ByVal sender As Object,

@@ -65,7 +65,7 @@ Public Class Configuration
     ''' </summary>
     Friend ReadOnly Property Screen
         Get
-            Return Me.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL)
+            Return Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
         End Get
     End Property
     Friend ReadOnly Property BusinessLogic As BusinessLogic
@@ -209,14 +209,14 @@ Public Class Configuration
             ' Only the Grid tab loads data. Any other tab refreshes no content.
             Select Case Me.Fields.Tabs.SelectedTab
                 Case "Grid"
-                    If Me.IsContentShowing Then _businessLogic.RefreshGrids_GridTab()
+                    If Me.IsContentShowing Then _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
                     ' If loading the grid aborted, the remaining steps are skipped. The Finally
                     ' block still reports the error.
                     If Me.IsAbortAndClose Then Exit Sub
                 Case Else
             End Select
 
-            MyBase.ScreenWindow.ScreenPanel.FindPanelById(View.FILTER_PANEL).ResetScrollbars()
+            MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
 
             Me.SelectInitialControl()
 
@@ -291,7 +291,7 @@ Public Class Configuration
     Friend Sub SelectFirstFilter()
         ' Starts the search after the collapse button in the expanded filter panel, so focus lands
         ' on the first filter that is a tab stop.
-        CType(MyBase.ScreenWindow.ScreenPanel.FindPanelById(View.EXPANDED_FILTER_PANEL), Control).SelectNextControl(ctl:=Me.Fields.FilterPanelCollapseButton, forward:=True, tabStopOnly:=True, nested:=True, wrap:=True)
+        CType(MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL), Control).SelectNextControl(ctl:=Me.Fields.FilterPanelCollapseButton, forward:=True, tabStopOnly:=True, nested:=True, wrap:=True)
     End Sub
     ''' <summary>
     ''' When the content panel does not exist, nothing changes, including the collapse button's
@@ -299,7 +299,7 @@ Public Class Configuration
     ''' </summary>
     Friend Sub SetContentPanelVisibility(isVisible As Boolean)
         With Me.Fields
-            Dim panel As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(View.CONTENT_PANEL)
+            Dim panel As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
             If panel IsNot Nothing Then
                 panel.Visible = isVisible
                 If isVisible Then

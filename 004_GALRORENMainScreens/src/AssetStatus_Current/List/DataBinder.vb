@@ -211,7 +211,7 @@ Public Class DataBinder
 
             FILTER_PANEL_DATA.ManufacturerID_CACHEITEM = Common.Helpers.APSV.DataLayer.Manufacturer.Get()
             If Not FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Success Then Throw New Common.Structures.ScreenDataException(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM, False, False)
-            .ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, Manufacturer.Fields.MANUFACTURERID, Manufacturer.Fields.MANUFACTURERNAME)
+            .ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERID, GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME)
 
             FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM = Common.Helpers.APSV.DataLayer.Client_SimpleList.Get(Nothing, False, True, False, False, False, False, False, False, Nothing)
             If Not FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM.Success Then Throw New Common.Structures.ScreenDataException(FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM, False, False)

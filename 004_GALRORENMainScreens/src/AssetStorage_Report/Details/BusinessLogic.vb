@@ -97,7 +97,7 @@ Namespace AssetStorage_Report.Details
             Exit Sub
           ElseIf (e.KeyCode = Keys.F4) Then
             ' A filter column width of 0 is how a collapsed filter pane is detected.
-            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
               ' Filter Pane is Collapsed
               _cfg.Fields.FilterPanelExpandButton.Highlight()
             Else
@@ -242,7 +242,7 @@ Namespace AssetStorage_Report.Details
       App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
       ' This assumes the content panel holds at least one control, because Controls(0) is indexed
       ' directly.
-      _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).Controls(0), True)
+      _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), True)
     End Sub
 
     Public Sub ExpandFilterButton_Click(sender As Object, e As EventArgs)

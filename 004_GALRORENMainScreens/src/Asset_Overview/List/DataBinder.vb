@@ -69,7 +69,7 @@ Namespace Asset_Overview.List
                         ' key.
                         Dim AssetID = CType(CType(row, DataRow).Field(Of Integer?)(Fields.Grid_Columns.AssetID.ColumnName), Integer?)
                         If AssetID IsNot Nothing Then
-                            Dim gridErrorRow = From row_FromGrid As DataRow In gridTable.Rows Where row_FromGrid.Field(Of Integer?)(Fields.Grid_Columns.AssetID.ColumnName) = AssetID
+                            Dim gridErrorRow = From row_FromGrid As DataRow In gridTable.AsEnumerable() Where row_FromGrid.Field(Of Integer?)(Fields.Grid_Columns.AssetID.ColumnName) = AssetID
                             Dim GridRowWithError = From row_FromGridWithError In gridErrorRow Select row_FromGridWithError
 
                             ' If no row has been returned with the above criteria, a row with the same unique DB PK number doesn't exist on the grid
@@ -124,8 +124,7 @@ Namespace Asset_Overview.List
                 fields.Grid.ErrorData = Nothing
 
                 fields.Grid.RefreshGrid(
-                            gridDataTable:=gridTable,
-                            gridErrorTable:=Nothing)
+                            data:=gridTable)
 
                 ' Now, apply the database permissions and default missing permissions based on default design settings of the control.
                 fields.Grid.ControlPermissions.ApplyPermissionType()

@@ -68,7 +68,7 @@ Namespace Asset_TypeUpdate.Editor
 				NewAssetTypeIDComboBox_CACHEITEM = APSV.DataLayer.AssetType_SimpleList.Get(Nothing, Nothing)
 				If Not NewAssetTypeIDComboBox_CACHEITEM.Success Then Throw New Common.Structures.ScreenDataException(NewAssetTypeIDComboBox_CACHEITEM, False, False)
 				.NewAssetTypeIDComboBox.Initialize(NewAssetTypeIDComboBox_CACHEITEM.Data, AssetType_SimpleList.Fields.ASSETTYPEID, AssetType_SimpleList.Fields.ASSETTYPENAME)
-				If .AssetID Is Nothing AndAlso Not .NewAssetTypeIDComboBox.SelectedValue Is Nothing Then .NewAssetTypeName = DirectCast(APSV.DataLayer.AssetType.Get(.NewAssetTypeIDComboBox.SelectedValue), GALROREN.Common.DAL.Framework.CacheItem).GetSingleValue(Of String)(AssetType.Fields.ASSETTYPENAME, True)
+				If .AssetID Is Nothing AndAlso Not .NewAssetTypeIDComboBox.SelectedValue Is Nothing Then .NewAssetTypeName = DirectCast(APSV.DataLayer.AssetType.Get(.NewAssetTypeIDComboBox.SelectedValue), GALROREN.Common.DAL.Framework.CacheItem).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetType.Fields.ASSETTYPENAME, True)
 				WFSV.IsSuppressEvents = False
 				IsDirty = False
 			End With

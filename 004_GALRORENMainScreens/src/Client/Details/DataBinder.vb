@@ -446,7 +446,7 @@ Namespace Client.Details
                                 Dim clientTypeId = [errorRow].Field(Of Integer?)(Fields.ClientTypeItemGrid_Columns.ClientTypeID.ColumnName)
 
                                 If clientTypeId IsNot Nothing Then
-                                    Dim filteredRows = From row As DataRow In wtd.Rows Where row.Field(Of Integer)(Fields.ClientTypeItemGrid_Columns.ClientTypeID.ColumnName) = clientTypeId.Value Select row
+                                    Dim filteredRows = From row As DataRow In wtd.AsEnumerable() Where row.Field(Of Integer)(Fields.ClientTypeItemGrid_Columns.ClientTypeID.ColumnName) = clientTypeId.Value Select row
                                     ' Only the first matching row is replaced, and all of its
                                     ' values are overwritten by the error row's values, status
                                     ' columns included.

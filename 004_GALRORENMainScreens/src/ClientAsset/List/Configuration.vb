@@ -179,7 +179,7 @@ Namespace ClientAsset.List
         ' unless the screen was opened with a spawn value.
         If Not _dataBinder.Filters_IsValid() OrElse ((Not CBool(SpawnParameters.HasSpawnCallValue)) AndAlso (Not CBool(IsInitialised))) Then
           IsContentShowing = False
-          Fields.Tabs.SelectDefaultTab(resetFilters:=False)
+          Fields.Tabs.SelectDefaultTab()
         Else
           ' Opening the screen with a visible filter value counts as a click on the filter button,
           ' so results show at once.
@@ -425,7 +425,7 @@ Namespace ClientAsset.List
 
           ' ErrorData is cleared so the next grid refresh does not apply the same errors again.
           .Grid.ErrorData = Nothing
-          .Grid.RefreshGrid(gridTable:=gridDataTable, selectedRows:=Nothing)
+          .Grid.RefreshGrid(data:=gridDataTable)
           .Grid.ControlPermissions.ApplyPermissionType()
 
         Catch ex As ScreenDataException

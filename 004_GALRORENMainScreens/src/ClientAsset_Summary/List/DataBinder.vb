@@ -40,9 +40,9 @@ Namespace ClientAsset_Summary.List
 				End If
 				' Each flag is read with its own Client.Get call. With no client selected, the
 				' flags keep their previous values.
-				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .HasClientAssetImport_TorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( Client.Fields.HasClientAssetImport_TorviNo, True)
-				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .HasNoClientAssetImport_TorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( Client.Fields.HasNoClientAssetImport_TorviNo, True)
-				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .IsTorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( Client.Fields.IsTorviNo, True)
+				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .HasClientAssetImport_TorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( GALROREN.Common.DAL.Silos.Client.Fields.HasClientAssetImport_TorviNo, True)
+				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .HasNoClientAssetImport_TorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( GALROREN.Common.DAL.Silos.Client.Fields.HasNoClientAssetImport_TorviNo, True)
+				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .IsTorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( GALROREN.Common.DAL.Silos.Client.Fields.IsTorviNo, True)
 				WFSV.IsSuppressEvents = False
 				IsDirty = False
 			End With
@@ -190,7 +190,7 @@ Namespace ClientAsset_Summary.List
 
 				FILTER_PANEL_DATA.ManufacturerID_CACHEITEM = APSV.DataLayer.Manufacturer.Get()
 				If Not FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Success Then Throw New GALROREN.Common.Structures.ScreenDataException(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM)
-				.ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, Manufacturer.Fields.ManufacturerID, Manufacturer.Fields.ManufacturerName)
+				.ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Manufacturer.Fields.ManufacturerID, GALROREN.Common.DAL.Silos.Manufacturer.Fields.ManufacturerName)
 
 				' The model list depends on the asset type, so the asset type must be set first.
 				' With no type, the model is cleared and made read-only.
@@ -218,9 +218,9 @@ Namespace ClientAsset_Summary.List
 		Public Sub RefreshTabDataChildFilters_GridTab()
 			With _cfg.Fields
 				WFSV.IsSuppressEvents = True	' Suppress all events during control values fill
-				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .HasClientAssetImport_TorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( Client.Fields.HasClientAssetImport_TorviNo, True)
-				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .HasNoClientAssetImport_TorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( Client.Fields.HasNoClientAssetImport_TorviNo, True)
-				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .IsTorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( Client.Fields.IsTorviNo, True)
+				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .HasClientAssetImport_TorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( GALROREN.Common.DAL.Silos.Client.Fields.HasClientAssetImport_TorviNo, True)
+				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .HasNoClientAssetImport_TorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( GALROREN.Common.DAL.Silos.Client.Fields.HasNoClientAssetImport_TorviNo, True)
+				If .ClientIDFilterComboBox.SelectedValue.HasValue Then .IsTorviNo = APSV.DataLayer.Client.Get(.ClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Boolean)( GALROREN.Common.DAL.Silos.Client.Fields.IsTorviNo, True)
 				WFSV.IsSuppressEvents = False
 			End With
 		End Sub

@@ -152,7 +152,7 @@ Namespace ClientInvoice.List
                         ' A width of 0 for the expanded filter panel column means the panel is
                         ' collapsed, so F4 highlights the expand button; otherwise it highlights
                         ' the collapse button.
-                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                             _cfg.Fields.FilterPanelExpandButton.Highlight()
                         Else
                             _cfg.Fields.FilterPanelCollapseButton.Highlight()

@@ -23,7 +23,7 @@ Namespace ClientInvoiceCreditLine.Editor
     Public Function IsValid() As Boolean
       If CacheItem Is Nothing Then Return False
       ' An expiry equal to the current time counts as expired.
-      If (Not GALROREN.Common.DAL.Data.ClientInvoiceCreditLine.CacheExists(CacheItem.CacheItemID)) OrElse (CacheItem.ExpiryDateTime <= Date.Now) Then
+      If (Not GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceCreditLine.CacheExists(CacheItem.CacheItemID)) OrElse (CacheItem.ExpiryDateTime <= Date.Now) Then
         CacheItem = Nothing
         Return False
       End If
@@ -31,7 +31,7 @@ Namespace ClientInvoiceCreditLine.Editor
       ' A combo cache item that is Nothing does not fail the check. Only the main CacheItem is
       ' required.
       If Not DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM Is Nothing Then
-        If (Not GALROREN.Common.DAL.Data.DebitCreditInvoiceLineType_SimpleList.CacheExists(DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM.CacheItemID)) OrElse (DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+        If (Not GALROREN.Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType_SimpleList.CacheExists(DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM.CacheItemID)) OrElse (DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM.ExpiryDateTime <= Date.Now) Then
           DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM = Nothing
           Return False
         End If
@@ -39,7 +39,7 @@ Namespace ClientInvoiceCreditLine.Editor
 
 
       If Not RelatedClientInvoiceSummaryLineIDComboBox_CACHEITEM Is Nothing Then
-        If (Not GALROREN.Common.DAL.Data.ClientInvoiceSummaryLine_SimpleList.CacheExists(RelatedClientInvoiceSummaryLineIDComboBox_CACHEITEM.CacheItemID)) OrElse (RelatedClientInvoiceSummaryLineIDComboBox_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+        If (Not GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoiceSummaryLine_SimpleList.CacheExists(RelatedClientInvoiceSummaryLineIDComboBox_CACHEITEM.CacheItemID)) OrElse (RelatedClientInvoiceSummaryLineIDComboBox_CACHEITEM.ExpiryDateTime <= Date.Now) Then
           RelatedClientInvoiceSummaryLineIDComboBox_CACHEITEM = Nothing
           Return False
         End If

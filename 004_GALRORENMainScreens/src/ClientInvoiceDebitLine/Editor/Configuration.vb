@@ -133,12 +133,12 @@ Namespace ClientInvoiceDebitLine.Editor
                                   ex.Message,
                                   ex.ParameterText,
                                   ex.UserErrorMessage,
-                                  currentFile:="C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceDebitLine\ClientInvoiceDebitLine.Editor\Configuration.vb",
-                                  currentProcedure:=NameOf(Initialise))
+                                  fileName:="C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceDebitLine\ClientInvoiceDebitLine.Editor\Configuration.vb",
+                                  NAME_OF_METHOD:=NameOf(Initialise))
             Catch ex As Exception
                 SetAbortAndClose(ex,
-                                  currentFile:="C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceDebitLine\ClientInvoiceDebitLine.Editor\Configuration.vb",
-                                  currentProcedure:=NameOf(Initialise))
+                                  fileName:="C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceDebitLine\ClientInvoiceDebitLine.Editor\Configuration.vb",
+                                  NAME_OF_METHOD:=NameOf(Initialise))
 
             Finally
                 ' Any abort raised while building the screen classes is reported as a critical
@@ -217,12 +217,12 @@ Namespace ClientInvoiceDebitLine.Editor
                                   ex.Message,
                                   ex.ParameterText,
                                   ex.UserErrorMessage,
-                                  currentFile:="C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceDebitLine\ClientInvoiceDebitLine.Editor\Configuration.vb",
-                                  currentProcedure:=NameOf(Refresh))
+                                  fileName:="C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceDebitLine\ClientInvoiceDebitLine.Editor\Configuration.vb",
+                                  NAME_OF_METHOD:=NameOf(Refresh))
             Catch ex As Exception
                 SetAbortAndClose(ex,
-                                  currentFile:="C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceDebitLine\ClientInvoiceDebitLine.Editor\Configuration.vb",
-                                  currentProcedure:=NameOf(Refresh))
+                                  fileName:="C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceDebitLine\ClientInvoiceDebitLine.Editor\Configuration.vb",
+                                  NAME_OF_METHOD:=NameOf(Refresh))
             Finally
 
                 ' Validation aborts are not escalated; only other failures go to the critical

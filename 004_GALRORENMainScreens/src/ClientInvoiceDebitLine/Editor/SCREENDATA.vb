@@ -23,7 +23,7 @@ Module SCREENDATA
 			Return False
 		End If
 
-		If DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM IsNot Nothing AndAlso (DebitCreditInvoiceLineType_SimpleList.CacheExists(DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM.CacheItemID) = False OrElse DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM.ExpiryDateTime <= DateTime.Now) Then
+		If DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM IsNot Nothing AndAlso (APSV.DataLayer.DebitCreditInvoiceLineType_SimpleList.CacheExists(DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM.CacheItemID) = False OrElse DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM.ExpiryDateTime <= DateTime.Now) Then
 			DebitCreditInvoiceLineTypeIDComboBox_CACHEITEM = Nothing
 			Return False
 		End If

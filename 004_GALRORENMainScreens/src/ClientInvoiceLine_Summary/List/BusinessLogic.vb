@@ -99,7 +99,7 @@ Namespace ClientInvoiceLine_Summary.List
                     ElseIf e.KeyCode = Keys.F4 Then ' F4: Toggle Filter Panel Expand/Collapse 
                         ' A zero-width expanded filter column is taken to mean the panel is
                         ' collapsed, so F4 expands it; any other width collapses it.
-                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                             _cfg.Fields.FilterPanelExpandButton.Highlight()
                         Else
                             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -278,7 +278,7 @@ Namespace ClientInvoiceLine_Summary.List
             App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
             ' Focus moves to the first control of the content panel once the filter panel is
             ' collapsed.
-            _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).Controls(0), True)
+            _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), True)
         End Sub
 
         Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)

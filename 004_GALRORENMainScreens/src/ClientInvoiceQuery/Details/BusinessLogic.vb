@@ -586,9 +586,9 @@ Public Class BusinessLogic
       If Not GeneralHelpers.IsSingleRow(cacheItem.Data) Then Return New CustomMethodSingleRowDataError(cacheItem)
 
       Dim result As JobHelperResult = New BlobStorageHelper(5, Nothing) _
-                                      .DownloadFile(cacheItem.Data.Rows(0).Field(Of String)(FileRef.Fields.FILESTORAGENAME),
-                                                    cacheItem.Data.Rows(0).Field(Of String)(FileRef.Fields.FILENAME),
-                                                    cacheItem.Data.Rows(0).Field(Of String)(FileRef.Fields.FILEEXTENSION),
+                                      .DownloadFile(cacheItem.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.FileRef.Fields.FILESTORAGENAME),
+                                                    cacheItem.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.FileRef.Fields.FILENAME),
+                                                    cacheItem.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.FileRef.Fields.FILEEXTENSION),
                                                     downloadPath)
 
       ' Only a critical error stops the download. Otherwise the folder is opened so the user can

@@ -81,7 +81,7 @@ Public Class BusinessLogic
 
                             ' A width of 0 means the filter panel is collapsed, so F4 highlights
                             ' the button that toggles it from its current state.
-                            If WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                            If WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                                 _cfg.Fields.FilterPanelExpandButton.Highlight()
                             Else
                                 _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -257,7 +257,7 @@ Public Class BusinessLogic
         WinForms.Base.App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
         ' Focus moves to the first control of the content panel, so that panel must hold at least
         ' one control.
-        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls.Item(0), True)
+        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls.Item(0), True)
 
     End Sub
 

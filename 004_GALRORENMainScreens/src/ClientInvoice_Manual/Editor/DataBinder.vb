@@ -68,10 +68,10 @@ Namespace ClientInvoice_Manual.Editor
                 ' For an existing statement, the client and PO reference come from the cached
                 ' invoice row.
                 If f.ClientInvoiceID IsNot Nothing Then
-                    f.ClientIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(ClientInvoice.Fields.CLIENTID, True)
+                    f.ClientIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.ClientInvoice.Fields.CLIENTID, True)
                 End If
                 If f.ClientInvoiceID IsNot Nothing Then
-                    f.ClientPORefTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(ClientInvoice.Fields.CLIENTPOREF, True)
+                    f.ClientPORefTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.ClientInvoice.Fields.CLIENTPOREF, True)
                 End If
                 WFSV.IsSuppressEvents = False
                 IsDirty = False

@@ -92,7 +92,7 @@ Public Class BusinessLogic
       With _cfg.Fields
         ' With no invoice id the client is cleared. The client handler is then called directly so
         ' the contact list follows the invoice.
-        .ClientID = If(.ClientInvoiceID.HasValue, APSV.DataLayer.ClientInvoice.Get(.ClientInvoiceID).GetSingleValue(Of Integer?)(ClientInvoice.Fields.CLIENTID, True), Nothing)
+        .ClientID = If(.ClientInvoiceID.HasValue, APSV.DataLayer.ClientInvoice.Get(.ClientInvoiceID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.ClientInvoice.Fields.CLIENTID, True), Nothing)
         ClientID_TextChanged(sender, e)
       End With
 

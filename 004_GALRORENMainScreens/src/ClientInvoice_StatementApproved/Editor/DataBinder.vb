@@ -76,7 +76,7 @@ Public Class DataBinder
             End If
 
             If .ClientInvoiceID.HasValue Then
-                .InvoiceRef = SCREENDATA.CacheItem.GetSingleValue(Of String)(ClientInvoice.Fields.INVOICEREF)
+                .InvoiceRef = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.ClientInvoice.Fields.INVOICEREF)
             End If
 
             ' These defaults apply only on first load, whether or not an invoice ID is set. Later
@@ -96,8 +96,8 @@ Public Class DataBinder
             If Not SCREENDATA.ApprovalMethodIDComboBox_CACHEITEM.Success Then Throw New ScreenDataException(SCREENDATA.ApprovalMethodIDComboBox_CACHEITEM)
             .ApprovalMethodIDComboBox.Initialize(SCREENDATA.ApprovalMethodIDComboBox_CACHEITEM.Data, ApprovalMethod.Fields.APPROVALMETHODID, ApprovalMethod.Fields.APPROVALMETHODNAME)
             ' Saved values are set after the list is initialised so they can match its items.
-            If .ClientInvoiceID.HasValue Then .ApprovalMethodIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(ClientInvoice.Fields.APPROVALMETHODID)
-            If .ClientInvoiceID.HasValue Then .ApprovalNotesTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(ClientInvoice.Fields.APPROVALNOTES)
+            If .ClientInvoiceID.HasValue Then .ApprovalMethodIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.ClientInvoice.Fields.APPROVALMETHODID)
+            If .ClientInvoiceID.HasValue Then .ApprovalNotesTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.ClientInvoice.Fields.APPROVALNOTES)
             If .ClientInvoiceID.HasValue Then .ClientID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Silos.ClientInvoice.Fields.CLIENTID)
             If .ClientInvoiceID Is Nothing AndAlso .ClientInvoiceID.HasValue Then .ClientID = APSV.DataLayer.ClientInvoice.Get(.ClientInvoiceID).GetSingleValue(Of Integer?)(Silos.ClientInvoice.Fields.CLIENTID)
 

@@ -186,7 +186,7 @@ Namespace ClientPrice.List
 					ElseIf e.KeyCode = Keys.F4 Then
 
 						' F4 Expand/Collapse Filter Panel 
-						If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+						If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
 							.Fields.FilterPanelExpandButton.Highlight()
 						Else
 							.Fields.FilterPanelCollapseButton.Highlight()
@@ -345,7 +345,7 @@ Namespace ClientPrice.List
 			App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 			' After collapsing, focus moves to the first control in the content panel, so that
 			' panel must hold at least one control.
-			_cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0))
+			_cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
 		End Sub
 
 		Public Sub ExpandFilterButton_Click(sender As Object, e As System.EventArgs)

@@ -236,7 +236,7 @@ Public Class Configuration
 
                 Case "Grid"
 
-                    If IsContentShowing Then _businessLogic.RefreshGrids_GridTab()
+                    If IsContentShowing Then _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
                     ' Exiting here still runs the Finally block, which reports the abort.
                     If IsAbortAndClose Then Exit Sub
                     _businessLogic.Grid_RefreshControlPermissions()

@@ -174,7 +174,7 @@ Namespace ClientPriceReview.Editor
 
 				IsContentShowing = True
 
-				_businessLogic.Main_RefreshControlPermissions()
+				_businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
 				_businessLogic.RefreshState()
 

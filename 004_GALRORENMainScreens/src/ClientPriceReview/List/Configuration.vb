@@ -231,7 +231,7 @@ Public Class Configuration
                 Case "Grid"
 
                     If IsContentShowing Then
-                        _businessLogic.RefreshGrids_GridTab()
+                        _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
                     End If
 
                     ' Exit Sub still runs the Finally block, so a failed grid load returns to the

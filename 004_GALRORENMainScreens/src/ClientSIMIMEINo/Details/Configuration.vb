@@ -225,7 +225,7 @@ Public Class Configuration
             Select Case Fields.Tabs.SelectedTab
                 Case "Main"
                     If Me.IsContentShowing Then
-                        _businessLogic.RefreshGrids_MainTab()
+                        _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
                     End If
                     ' Refreshing the grid can set the abort flag. Stop before permissions are
                     ' applied to an aborted screen.

@@ -264,12 +264,12 @@ Public Class Configuration
       Select Case Me.Fields.Tabs.SelectedTab
 
         Case "Main"
-          _businessLogic.Main_RefreshControlPermissions()
+          _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
 
         Case "ConveyorLane"
           ' Call BL to Refresh Grids for this Tab
-          If IsContentShowing Then _businessLogic.RefreshGrids_ConveyorLaneTab()
+          If IsContentShowing Then _businessLogic.RefreshGrids_ConveyorLaneTab(Nothing, Nothing)
 
           ' Return if Abort and Close during Grid Refresh
           If IsAbortAndClose Then Return
@@ -288,7 +288,7 @@ Public Class Configuration
             Me.IsScreenTabFilterRefreshInProgress = False
 
           ' Call BL to Refresh Grids for this Tab
-          If IsContentShowing Then _businessLogic.RefreshGrids_ConveyorOutputTab()
+          If IsContentShowing Then _businessLogic.RefreshGrids_ConveyorOutputTab(Nothing, Nothing)
 
           ' Return if Abort and Close during Grid Refresh
           If IsAbortAndClose Then Return
@@ -303,7 +303,7 @@ Public Class Configuration
         Case "ConveyorLaneOwnerClient"
 
           ' Call BL to Refresh Grids for this Tab
-          If IsContentShowing Then _businessLogic.RefreshGrids_ConveyorLaneOwnerClientTab()
+          If IsContentShowing Then _businessLogic.RefreshGrids_ConveyorLaneOwnerClientTab(Nothing, Nothing)
 
           ' Return if Abort and Close during Grid Refresh
           If IsAbortAndClose Then Return
@@ -346,7 +346,7 @@ Public Class Configuration
       If (IsAbortAndClose AndAlso IsNotValidation) _
           Then
         _dataBinder.IsDirty = False
-        BusinessLogic.Main_RefreshControlPermissions()
+        BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
         MainForm.ScreenCriticalError(Me)
       End If

@@ -152,51 +152,51 @@ Public Class DataBinder
 
          'Set all the values for the controls here from SCREENDATA.CacheItem
 
-         If .ConfigID.HasValue = True Then .ClientReportCCEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.CLIENTREPORTCCEMAILADDRESS, True)
+         If .ConfigID.HasValue = True Then .ClientReportCCEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.CLIENTREPORTCCEMAILADDRESS, True)
          ' Every assignment is guarded by ConfigID.HasValue because LoadScreenData leaves
          ' CacheItem as Nothing when there is no ID. With no ID the controls keep their current
          ' values, which on an uninitialised screen are the cleared values set above. A new field
          ' needs both a guarded line here and a place in every Save argument list.
-         If .ConfigID.HasValue = True Then .ReportAddressTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.REPORTADDRESSTEXT, True)
-         If .ConfigID.HasValue = True Then .ReportContactTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.REPORTCONTACTTEXT, True)
-         If .ConfigID.HasValue = True Then .ReportNonConformanceTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.REPORTNONCONFORMANCETEXT, True)
+         If .ConfigID.HasValue = True Then .ReportAddressTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPORTADDRESSTEXT, True)
+         If .ConfigID.HasValue = True Then .ReportContactTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPORTCONTACTTEXT, True)
+         If .ConfigID.HasValue = True Then .ReportNonConformanceTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPORTNONCONFORMANCETEXT, True)
 
-         If .ConfigID.HasValue = True Then .Disposal_SummaryEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.DISPOSAL_SUMMARYEMAILTEXT, True)
-         If .ConfigID.HasValue = True Then .Disposal_SummaryIntroTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.DISPOSAL_SUMMARYINTROTEXT, True)
+         If .ConfigID.HasValue = True Then .Disposal_SummaryEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.DISPOSAL_SUMMARYEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .Disposal_SummaryIntroTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.DISPOSAL_SUMMARYINTROTEXT, True)
 
-         If .ConfigID.HasValue = True Then .Triage_ConsignmentClientEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.TRIAGE_CONSIGNMENTCLIENTEMAILTEXT, True)
-         If .ConfigID.HasValue = True Then .Triage_ConsignmentClientIntroTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.TRIAGE_CONSIGNMENTCLIENTINTROTEXT, True)
-         If .ConfigID.HasValue = True Then .Triage_OriginatorClientEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.TRIAGE_ORIGINATORCLIENTEMAILTEXT, True)
-         If .ConfigID.HasValue = True Then .Triage_OriginatorClientIntroTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.TRIAGE_ORIGINATORCLIENTINTROTEXT, True)
+         If .ConfigID.HasValue = True Then .Triage_ConsignmentClientEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.TRIAGE_CONSIGNMENTCLIENTEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .Triage_ConsignmentClientIntroTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.TRIAGE_CONSIGNMENTCLIENTINTROTEXT, True)
+         If .ConfigID.HasValue = True Then .Triage_OriginatorClientEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.TRIAGE_ORIGINATORCLIENTEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .Triage_OriginatorClientIntroTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.TRIAGE_ORIGINATORCLIENTINTROTEXT, True)
 
-         If .ConfigID.HasValue = True Then .ForeignAsset_ConsignmentClientEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.FOREIGNASSET_CONSIGNMENTCLIENTEMAILTEXT, True)
-         If .ConfigID.HasValue = True Then .ForeignAsset_OriginatorClientEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.FOREIGNASSET_ORIGINATORCLIENTEMAILTEXT, True)
-         If .ConfigID.HasValue = True Then .ForeignAssetCCEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.FOREIGNASSETCCEMAILADDRESS, True)
-         If .ConfigID.HasValue = True Then .RepatAssetCCEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.REPATASSETCCEMAILADDRESS, True)
+         If .ConfigID.HasValue = True Then .ForeignAsset_ConsignmentClientEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.FOREIGNASSET_CONSIGNMENTCLIENTEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .ForeignAsset_OriginatorClientEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.FOREIGNASSET_ORIGINATORCLIENTEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .ForeignAssetCCEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.FOREIGNASSETCCEMAILADDRESS, True)
+         If .ConfigID.HasValue = True Then .RepatAssetCCEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPATASSETCCEMAILADDRESS, True)
 
-         If .ConfigID.HasValue = True Then .Repatriation_ConsignmentClientEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.REPATRIATION_CONSIGNMENTCLIENTEMAILTEXT, True)
-         If .ConfigID.HasValue = True Then .Repatriation_ConsignmentClientIntroTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.REPATRIATION_CONSIGNMENTCLIENTINTROTEXT, True)
-         If .ConfigID.HasValue = True Then .Repatriation_OwnerNotificationEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.REPATRIATION_OWNERNOTIFICATIONEMAILTEXT, True)
-         If .ConfigID.HasValue = True Then .Repatriation_UnknownOwnerNotificationEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.REPATRIATION_UNKNOWNOWNERNOTIFICATIONEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .Repatriation_ConsignmentClientEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPATRIATION_CONSIGNMENTCLIENTEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .Repatriation_ConsignmentClientIntroTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPATRIATION_CONSIGNMENTCLIENTINTROTEXT, True)
+         If .ConfigID.HasValue = True Then .Repatriation_OwnerNotificationEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPATRIATION_OWNERNOTIFICATIONEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .Repatriation_UnknownOwnerNotificationEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPATRIATION_UNKNOWNOWNERNOTIFICATIONEMAILTEXT, True)
 
-         If .ConfigID.HasValue = True Then .DestructionCertificateAddressTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.DESTRUCTIONCERTIFICATEADDRESSTEXT, True)
-         If .ConfigID.HasValue = True Then .DestructionCertificateDocumentControlTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.DESTRUCTIONCERTIFICATEDOCUMENTCONTROLTEXT, True)
+         If .ConfigID.HasValue = True Then .DestructionCertificateAddressTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.DESTRUCTIONCERTIFICATEADDRESSTEXT, True)
+         If .ConfigID.HasValue = True Then .DestructionCertificateDocumentControlTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.DESTRUCTIONCERTIFICATEDOCUMENTCONTROLTEXT, True)
 
-         If .ConfigID.HasValue = True Then .ClientInvoiceApprovalExceededEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.CLIENTINVOICEAPPROVALEXCEEDEDEMAILTEXT, True)
-         If .ConfigID.HasValue = True Then .ClientInvoiceApprovalWarningEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.CLIENTINVOICEAPPROVALWARNINGEMAILTEXT, True)
-         If .ConfigID.HasValue = True Then .ClientInvoiceCCEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.CLIENTINVOICECCEMAILADDRESS, True)
+         If .ConfigID.HasValue = True Then .ClientInvoiceApprovalExceededEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.CLIENTINVOICEAPPROVALEXCEEDEDEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .ClientInvoiceApprovalWarningEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.CLIENTINVOICEAPPROVALWARNINGEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .ClientInvoiceCCEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.CLIENTINVOICECCEMAILADDRESS, True)
          ' This is the only non-string field. It is read as Integer? and sent back to Save through
          ' CType to Integer?, so both ends must change together if its type changes.
-         If .ConfigID.HasValue = True Then .ClientInvoiceDefaultCreditDaysTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Config.Fields.CLIENTINVOICEDEFAULTCREDITDAYS, True)
-         If .ConfigID.HasValue = True Then .ClientInvoiceEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.CLIENTINVOICEEMAILTEXT, True)
-         If .ConfigID.HasValue = True Then .ClientStatementEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.CLIENTSTATEMENTEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .ClientInvoiceDefaultCreditDaysTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Config.Fields.CLIENTINVOICEDEFAULTCREDITDAYS, True)
+         If .ConfigID.HasValue = True Then .ClientInvoiceEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.CLIENTINVOICEEMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .ClientStatementEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.CLIENTSTATEMENTEMAILTEXT, True)
 
-         If .ConfigID.HasValue = True Then .InvoiceFooterTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.INVOICEFOOTERTEXT, True)
-         If .ConfigID.HasValue = True Then .StatementFooterTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.STATEMENTFOOTERTEXT, True)
+         If .ConfigID.HasValue = True Then .InvoiceFooterTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.INVOICEFOOTERTEXT, True)
+         If .ConfigID.HasValue = True Then .StatementFooterTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.STATEMENTFOOTERTEXT, True)
 
-         If .ConfigID.HasValue = True Then .AssetEventReportErrorEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.ASSETEVENTREPORTERROREMAILADDRESS, True)
-         If .ConfigID.HasValue = True Then .InStockAssetReportErrorEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.INSTOCKASSETREPORTERROREMAILADDRESS, True)
-         If .ConfigID.HasValue = True Then .ReportErrorEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Config.Fields.REPORTERROREMAILTEXT, True)
+         If .ConfigID.HasValue = True Then .AssetEventReportErrorEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.ASSETEVENTREPORTERROREMAILADDRESS, True)
+         If .ConfigID.HasValue = True Then .InStockAssetReportErrorEmailAddressTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.INSTOCKASSETREPORTERROREMAILADDRESS, True)
+         If .ConfigID.HasValue = True Then .ReportErrorEmailTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPORTERROREMAILTEXT, True)
 
          WFSV.IsSuppressEvents = False
          ' The loaded values match the stored record, so the screen starts clean.

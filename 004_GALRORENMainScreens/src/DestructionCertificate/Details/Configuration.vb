@@ -208,7 +208,7 @@ Public Class Configuration
             ' Only the Main tab has control permissions to refresh.
             Select Case Fields.Tabs.SelectedTab
                 Case "Main"
-                    _businessLogic.Main_RefreshControlPermissions()
+                    _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
             End Select
 
             Fields.HeaderPanelSubTitleLabel.Caption = DataBinder.GetScreenSubTitle()
@@ -233,7 +233,7 @@ Public Class Configuration
             ' flag, resets control permissions and reports a critical error.
             If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
                 DataBinder.IsDirty = False
-                BusinessLogic.Main_RefreshControlPermissions()
+                BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                 My.Forms.MainForm.ScreenCriticalError(Me)
             End If
         End Try

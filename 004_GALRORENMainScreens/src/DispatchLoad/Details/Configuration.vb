@@ -240,7 +240,7 @@ Namespace DispatchLoad.Details
                         If Not StockLocation_DispatchPalletTab_IsInitialised OrElse Not TAB_STOCKLOCATION_DISPATCHPALLET_FILTER_DATA.IsValid(Fields) Then _dataBinder.RefreshTabFilters_StockLocation_DispatchPalletTab()
                         IsScreenTabFilterRefreshInProgress = False
 
-                        If IsContentShowing Then _businessLogic.RefreshGrids_StockLocation_DispatchPalletTab()
+                        If IsContentShowing Then _businessLogic.RefreshGrids_StockLocation_DispatchPalletTab(Nothing, Nothing)
                         ' Exit Sub inside Try still runs the Finally, so drawing is resumed. The
                         ' tab is not marked initialised, so the next Refresh reloads its filters.
                         If IsAbortAndClose Then Exit Sub
@@ -254,13 +254,13 @@ Namespace DispatchLoad.Details
                         If Not SalesOrderLineTab_IsInitialised OrElse Not TAB_SALESORDERLINE_FILTER_DATA.IsValid(Fields) Then _dataBinder.RefreshTabFilters_SalesOrderLineTab()
                         IsScreenTabFilterRefreshInProgress = False
 
-                        If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderLineTab()
+                        If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderLineTab(Nothing, Nothing)
                         If IsAbortAndClose Then Exit Sub
 
                         SalesOrderLineTab_IsInitialised = True
 
                     Case "DispatchLoadOrder"
-                        If IsContentShowing Then _businessLogic.RefreshGrids_DispatchLoadOrderTab()
+                        If IsContentShowing Then _businessLogic.RefreshGrids_DispatchLoadOrderTab(Nothing, Nothing)
                         If IsAbortAndClose Then Exit Sub
 
                         _businessLogic.DispatchLoadOrder_RefreshControlPermissions(USER_INTERACTION)
@@ -294,7 +294,7 @@ Namespace DispatchLoad.Details
                 ' interaction argument before the error is reported.
                 If IsAbortAndClose AndAlso IsNotValidation Then
                     _dataBinder.IsDirty = False
-                    BusinessLogic.Main_RefreshControlPermissions()
+                    BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                     MainForm.ScreenCriticalError(Me)
                 End If
                 ' Always runs, pairing with the SuspendDrawing at the top, including the early

@@ -36,7 +36,7 @@ Namespace DispatchOrder.Details
                 End If
 
                 _cfg.DataBinder.IsDirty = True
-                Main_RefreshControlPermissions()
+                Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                 RefreshState()
 
             End With
@@ -62,7 +62,7 @@ Namespace DispatchOrder.Details
             With _cfg.Fields
 
                 _cfg.DataBinder.IsDirty = True
-                Main_RefreshControlPermissions()
+                Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             End With
 
@@ -82,7 +82,7 @@ Namespace DispatchOrder.Details
             With _cfg.Fields
 
                 _cfg.DataBinder.IsDirty = True
-                Main_RefreshControlPermissions()
+                Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             End With
 
@@ -124,7 +124,7 @@ Namespace DispatchOrder.Details
                 End If
 
                 _cfg.DataBinder.IsDirty = True
-                Main_RefreshControlPermissions()
+                Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             End With
 
@@ -159,7 +159,7 @@ Namespace DispatchOrder.Details
                 End If
 
                 _cfg.DataBinder.IsDirty = True
-                Main_RefreshControlPermissions()
+                Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                 RefreshState()
             End With
 
@@ -179,7 +179,7 @@ Namespace DispatchOrder.Details
             With _cfg.Fields
 
                 _cfg.DataBinder.IsDirty = True
-                Main_RefreshControlPermissions()
+                Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                 RefreshState()
 
             End With
@@ -200,7 +200,7 @@ Namespace DispatchOrder.Details
             With _cfg.Fields
 
                 _cfg.DataBinder.IsDirty = True
-                Main_RefreshControlPermissions()
+                Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             End With
 
@@ -220,7 +220,7 @@ Namespace DispatchOrder.Details
             With _cfg.Fields
 
                 _cfg.DataBinder.IsDirty = True
-                Main_RefreshControlPermissions()
+                Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             End With
 
@@ -240,7 +240,7 @@ Namespace DispatchOrder.Details
             With _cfg.Fields
 
                 _cfg.DataBinder.IsDirty = True
-                Main_RefreshControlPermissions()
+                Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             End With
 

@@ -171,7 +171,7 @@ Namespace DispatchOrder.List
 
                         ' A filter panel column width of 0 means the panel is collapsed, so the
                         ' button that would open it is highlighted.
-                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                             Me._cfg.Fields.FilterPanelExpandButton.Highlight()
                         Else
                             Me._cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -422,7 +422,7 @@ Namespace DispatchOrder.List
             ' collapsed filter panel.
             App.MainForm.CollapseFilterPanel(Me._cfg.IsContentShowing)
 
-            Me._cfg.SelectNextControl(CType(Me._cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls.Item(0), True)
+            Me._cfg.SelectNextControl(CType(Me._cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls.Item(0), True)
 
         End Sub
 

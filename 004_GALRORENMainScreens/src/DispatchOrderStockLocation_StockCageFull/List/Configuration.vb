@@ -130,12 +130,12 @@ Public Class Configuration
                  ex.Message,
                  ex.ParameterText,
                  ex.UserErrorMessage,
-                 callingMethodName:="Initialise")
+                 NAME_OF_METHOD:="Initialise")
 
             Catch ex As Exception
 
                 SetAbortAndClose(ex,
-                 callingMethodName:="Initialise")
+                 NAME_OF_METHOD:="Initialise")
 
             Finally
                 ' This also runs when a Catch above set the abort flag, so every failure during
@@ -253,7 +253,7 @@ Public Class Configuration
 
                     If IsContentShowing Then
 
-                        _businessLogic.RefreshGrids_GridTab()
+                        _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
 
                     End If
 
@@ -284,12 +284,12 @@ Public Class Configuration
                  ex.Message,
                  ex.ParameterText,
                  ex.UserErrorMessage,
-                 callingMethodName:="Refresh")
+                 NAME_OF_METHOD:="Refresh")
 
         Catch ex As Exception
 
             SetAbortAndClose(ex,
-                callingMethodName:="Refresh")
+                NAME_OF_METHOD:="Refresh")
 
         Finally
 

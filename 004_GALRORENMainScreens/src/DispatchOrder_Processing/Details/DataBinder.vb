@@ -83,10 +83,10 @@ Namespace DispatchOrder_Processing.Details
                 End If
 
                 If .DispatchOrderID IsNot Nothing Then
-                    .SubtitleText = SCREENDATA.CacheItem.GetSingleValue(Of String)(DispatchOrder.Fields.SUBTITLETEXT)
+                    .SubtitleText = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.SUBTITLETEXT)
                 End If
                 If .DispatchOrderID IsNot Nothing Then
-                    .TotalAssetCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DispatchOrder.Fields.TOTALASSETCOUNT)
+                    .TotalAssetCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.TOTALASSETCOUNT)
                 End If
 
                 ' Together with the next check, IsActive becomes True on the first load whether or

@@ -196,7 +196,7 @@ Namespace ExcelImport_ClientAssetImport_TorviNo.Editor
                     _businessLogic.PostInitialise_Action()
                 End If
 
-                _businessLogic.Main_RefreshControlPermissions()
+                _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                 Fields.HeaderPanelSubTitleLabel.Caption = Me.DataBinder.GetScreenSubTitle
 

@@ -72,7 +72,7 @@ Namespace ExcelImport_SalesOrderTransferLine.Editor
         End If
 
         ' This relies on the single-row cache item loaded just above.
-        If .SalesOrderID.HasValue Then .SalesOrderFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrder.Fields.SALESORDERFULLNAME, True)
+        If .SalesOrderID.HasValue Then .SalesOrderFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrder.Fields.SALESORDERFULLNAME, True)
 
       End With
 

@@ -32,13 +32,13 @@ Namespace ExcelImport_UndoDispatchApproval.Editor
             Try
 
                 With _cfg
-                    If e.KeyCode = GALRORENKeys.F7 Then
+                    If e.KeyCode = Keys.F7 Then
                         _cfg.SelectNextControl(_cfg.Screen.ActiveControl, False)
-                    ElseIf e.KeyCode = GALRORENKeys.F8 Then
+                    ElseIf e.KeyCode = Keys.F8 Then
                         _cfg.SelectNextControl(_cfg.Screen.ActiveControl, True)
-                    ElseIf e.KeyCode = GALRORENKeys.F12 Then
+                    ElseIf e.KeyCode = Keys.F12 Then
                         _cfg.Fields.MainSaveButton.Highlight()
-                    ElseIf e.Alt And e.KeyCode = GALRORENKeys.S Then
+                    ElseIf e.Alt And e.KeyCode = Keys.S Then
                         ' The shortcut only presses the button while it is allowed, so a button
                         ' disabled during an import cannot be triggered from the keyboard.
                         If _cfg.Fields.MainSaveButton.ControlPermissions.CurrentPermissionType = PermissionType.Allow Then
@@ -47,9 +47,9 @@ Namespace ExcelImport_UndoDispatchApproval.Editor
                             ' neither.
                             _cfg.BusinessLogic.MainSaveButton_Click(Nothing, Nothing)
                         End If
-                    ElseIf e.KeyCode = GALRORENKeys.F11 Then
+                    ElseIf e.KeyCode = Keys.F11 Then
                         _cfg.Fields.MainCancelButton.Highlight()
-                    ElseIf e.Alt And e.KeyCode = GALRORENKeys.C Then
+                    ElseIf e.Alt And e.KeyCode = Keys.C Then
                         ' CancelButton_Click does no permission check of its own, so this guard is
                         ' the only one for Alt+C.
                         If _cfg.Fields.MainCancelButton.ControlPermissions.CurrentPermissionType = PermissionType.Allow Then

@@ -78,7 +78,7 @@ Namespace ExcelImport_UndoDispatchApproval.Editor
 
                 ' The name is read only when an ID exists, because the cache is Nothing otherwise.
                 If .DispatchOrderID.HasValue Then
-                    .DispatchOrderFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(DispatchOrder.Fields.DISPATCHORDERFULLNAME)
+                    .DispatchOrderFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.DISPATCHORDERFULLNAME)
                 End If
 
                 Settings.WFSV.IsSuppressEvents = False

@@ -161,7 +161,7 @@ Public Class Configuration
 
             IsContentShowing = True
 
-            _businessLogic.Main_RefreshControlPermissions()
+            _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             _businessLogic.RefreshState()
 

@@ -259,14 +259,14 @@ Namespace ForeignAssetActionImport.Details
         Select Case Fields.Tabs.SelectedTab
           Case "ForeignAssetAction_ValidImport"
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_ForeignAssetAction_ValidImportTab()
+              _businessLogic.RefreshGrids_ForeignAssetAction_ValidImportTab(Nothing, Nothing)
             End If
             ' Return inside the Try still runs the Finally, so the abort is reported there.
             If IsAbortAndClose Then Return
 
           Case "ForeignAssetAction_InvalidImport"
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_ForeignAssetAction_InvalidImportTab()
+              _businessLogic.RefreshGrids_ForeignAssetAction_InvalidImportTab(Nothing, Nothing)
             End If
             If IsAbortAndClose Then Return
 

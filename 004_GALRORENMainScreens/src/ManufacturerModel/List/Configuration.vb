@@ -223,7 +223,7 @@ Namespace ManufacturerModel.List
                 Select Case Me.Fields.Tabs.SelectedTab
                     Case "Grid"
                         If (IsContentShowing) Then
-                            _businessLogic.RefreshGrids_GridTab()
+                            _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
                         End If
 
                         If (IsAbortAndClose) Then

@@ -198,7 +198,7 @@ Namespace ManufacturerModel.List
 
 			FILTER_PANEL_DATA.ManufacturerID_CACHEITEM = APSV.DataLayer.Manufacturer.Get
 			If Not FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM)
-			f.ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, Manufacturer.Fields.MANUFACTURERID, Manufacturer.Fields.MANUFACTURERNAME)
+			f.ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERID, GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME)
 
 			' Asset Model combo box is dependant upon the Asset Type value - if one is selected, refresh and show Asset Models for selected Asset Type
 			If f.AssetTypeIDFilterComboBox.SelectedValue IsNot Nothing Then

@@ -52,7 +52,7 @@ Namespace PickListItem_Unexpected.Editor
                 ' come from the spawn parameters, and only on first load.
                 If .PickListItemID.HasValue Then
 
-                    .IsUnexpected = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(PickListItem.Fields.ISUNEXPECTED, True)
+                    .IsUnexpected = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DAL.Silos.PickListItem.Fields.ISUNEXPECTED, True)
 
                 End If
 
@@ -64,7 +64,7 @@ Namespace PickListItem_Unexpected.Editor
 
 
                 If .PickListItemID.HasValue Then
-                    .PickListID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(PickListItem.Fields.PICKLISTID, True)
+                    .PickListID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.PickListItem.Fields.PICKLISTID, True)
                 End If
 
                 If Not .PickListItemID.HasValue AndAlso Not _cfg.IsInitialised Then
@@ -74,7 +74,7 @@ Namespace PickListItem_Unexpected.Editor
 
                 If .PickListItemID.HasValue Then
 
-                    .ItemStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(PickListItem.Fields.ITEMSTOCKLOCATIONNAME, True)
+                    .ItemStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(DAL.Silos.PickListItem.Fields.ITEMSTOCKLOCATIONNAME, True)
 
                 End If
 

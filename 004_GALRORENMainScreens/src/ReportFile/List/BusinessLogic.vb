@@ -62,7 +62,7 @@ Namespace ReportFile.List
 					'--------------------------------------------------------------------------------------------
 					' Ok, lets see which button is visible so that we know which one to highlight
 					'--------------------------------------------------------------------------------------------
-					With App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL)
+					With WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL)
 						' A zero-width expanded filter column means the panel is collapsed, so the
 						' expand button is the visible one.
 						If .Width = 0 Then
@@ -233,15 +233,15 @@ Namespace ReportFile.List
 
 		Public Sub CollapseFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)
 
-			App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
+			WinForms.Base.App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 
 			' After collapsing, focus moves to the control after the content panel's first child.
-			_cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
+			_cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
 		End Sub
 
 		Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)
 
-			App.MainForm.ExpandFilterPanel(_cfg.IsContentShowing)
+			WinForms.Base.App.MainForm.ExpandFilterPanel(_cfg.IsContentShowing)
 
 			_cfg.SelectFirstFilter()
 		End Sub

@@ -91,7 +91,7 @@ Partial Public Class BusinessLogic
 				ElseIf e.KeyCode = Keys.F4 Then
 					' A zero-width filter column means the panel is collapsed. F4 only highlights
 					' the matching button and does not click it.
-					If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+					If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
 						_cfg.Fields.FilterPanelExpandButton.Highlight()
 					Else
 						_cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -233,7 +233,7 @@ Partial Public Class BusinessLogic
 
 		' This assumes the content panel holds at least one control, since Controls(0) is read
 		' without a check.
-		_cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing).Controls(0), True)
+		_cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), True)
 
 	End Sub
 

@@ -89,7 +89,7 @@ Namespace SalesOrderLine_Processing.Selector
                 ' the Controller attaches its handlers only once.
                 If _fields Is Nothing Then
 
-                    _fields = New Fields(config:=Me)
+                    _fields = New Fields(Me)
 
                 End If
 
@@ -137,7 +137,7 @@ Namespace SalesOrderLine_Processing.Selector
 
                 If IsAbortAndClose Then
 
-                    MainForm.ScreenCriticalError(config:=Me)
+                    MainForm.ScreenCriticalError(Me)
 
                 End If
 
@@ -226,7 +226,7 @@ Namespace SalesOrderLine_Processing.Selector
 
                 If IsAbortAndClose Then
 
-                    MainForm.ScreenCriticalError(config:=Me)
+                    MainForm.ScreenCriticalError(Me)
 
                 End If
 

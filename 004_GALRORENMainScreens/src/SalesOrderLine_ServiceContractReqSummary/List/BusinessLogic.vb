@@ -38,7 +38,7 @@ Namespace SalesOrderLine_ServiceContractReqSummary.List
                         ' A zero-width filter column means the panel is collapsed, so the expand
                         ' button is highlighted. Otherwise the collapse button is. This only
                         ' highlights a button and does not click it.
-                        If MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                        If MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                             _cfg.Fields.FilterPanelExpandButton.Highlight()
                         Else
                             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -153,7 +153,7 @@ Namespace SalesOrderLine_ServiceContractReqSummary.List
             MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
             ' Focus moves to the next tab stop after the first control of the content panel,
             ' wrapping if needed.
-            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
+            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
         End Sub
 
         Public Sub ExpandFilterButton_Click(sender As Object, e As EventArgs)

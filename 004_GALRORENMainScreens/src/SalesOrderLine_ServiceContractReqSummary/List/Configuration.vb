@@ -30,7 +30,7 @@ Namespace SalesOrderLine_ServiceContractReqSummary.List
 
         Friend ReadOnly Property Screen
             Get
-                Return ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL)
+                Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
             End Get
         End Property
 
@@ -182,7 +182,7 @@ Namespace SalesOrderLine_ServiceContractReqSummary.List
                         If IsAbortAndClose Then Exit Sub
                 End Select
 
-                ScreenWindow.ScreenPanel.FindPanelById(View.FILTER_PANEL).ResetScrollbars()
+                ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
 
                 SelectInitialControl()
 
@@ -260,12 +260,12 @@ Namespace SalesOrderLine_ServiceContractReqSummary.List
         Friend Sub SelectFirstFilter()
             ' Starting from the collapse button selects the first tab stop after it in the
             ' expanded filter panel.
-            ScreenWindow.ScreenPanel.FindPanelById(View.EXPANDED_FILTER_PANEL).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+            ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
         End Sub
 
         Friend Sub SetContentPanelVisibility(ByVal isVisible As Boolean)
             With Fields
-                Dim contentPanel As LayoutPanel = MainForm.ScreenDock.GetLayoutPanel(View.CONTENT_PANEL)
+                Dim contentPanel As LayoutPanel = MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 
                 ' If the content panel is not found, neither its visibility nor the collapse
                 ' button changes.

@@ -117,7 +117,7 @@ Namespace SalesOrder_Add.Editor
                         ' A failed lookup is thrown as ScreenDataException, which the catch below
                         ' turns into abort-and-close of the screen.
                         If Not SCREENDATA.ClientInvoiceGroupIDComboBox_CACHEITEM.Success Then
-                            Throw New Structures.ScreenDataException(SCREENDATA.ClientInvoiceGroupIDComboBox_CACHEITEM, IsReadingSingleRecord:=False, IsUpdateRetryRequired:=False)
+                            Throw New Structures.ScreenDataException(SCREENDATA.ClientInvoiceGroupIDComboBox_CACHEITEM, False, False)
                         End If
 
                         ' Events are suppressed only while the list is filled, so loading items
@@ -464,9 +464,9 @@ Namespace SalesOrder_Add.Editor
         Protected Function GetState() As State
 
             With _cfg.Fields
-                ' IsAddNew and IsEditSaved are always opposites, and both depend only on whether
+                ' Add and Edit are always opposites, and both depend only on whether
                 ' SalesOrderID has a value.
-                Return New State(IsAddNew:=Not .SalesOrderID.HasValue, IsEditSaved:=.SalesOrderID.HasValue, IsNotInvoiceGroup:=GeneralHelpers.ExactMatch(.IsInvoiceGroup, False))
+                Return New State(Add:=Not .SalesOrderID.HasValue, Edit:=.SalesOrderID.HasValue, IsNotInvoiceGroup:=GeneralHelpers.ExactMatch(.IsInvoiceGroup, False))
             End With
 
         End Function

@@ -430,9 +430,9 @@ Namespace ServiceContract.Details
                 Catch ex As ScreenDataException
                     ' A ScreenDataException carries its own parameter text and user message. Any
                     ' other exception is recorded with only the exception and the method name.
-                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, End_Sub:=NameOf(Refresh_ServiceContractModelGrid))
+                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, NAME_OF_METHOD:=NameOf(Refresh_ServiceContractModelGrid))
                 Catch ex As Exception
-                    _cfg.SetAbortAndClose(ex, End_Sub:=NameOf(Refresh_ServiceContractModelGrid))
+                    _cfg.SetAbortAndClose(ex, NAME_OF_METHOD:=NameOf(Refresh_ServiceContractModelGrid))
                 Finally
                     ' Runs on every exit, so the critical-error handling fires whenever the abort
                     ' flag is set, including when it was set before this call.
@@ -544,9 +544,9 @@ Namespace ServiceContract.Details
                     .ModelGroupGrid.ControlPermissions.ApplyPermissionType()
 
                 Catch ex As ScreenDataException
-                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, End_Sub:=NameOf(Refresh_ModelGroupGrid))
+                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, NAME_OF_METHOD:=NameOf(Refresh_ModelGroupGrid))
                 Catch ex As Exception
-                    _cfg.SetAbortAndClose(ex, End_Sub:=NameOf(Refresh_ModelGroupGrid))
+                    _cfg.SetAbortAndClose(ex, NAME_OF_METHOD:=NameOf(Refresh_ModelGroupGrid))
                 Finally
                     If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
                 End Try
@@ -658,9 +658,9 @@ Namespace ServiceContract.Details
                     .ModelGroupItemGrid.ControlPermissions.ApplyPermissionType()
 
                 Catch ex As ScreenDataException
-                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, End_Sub:=NameOf(Refresh_ModelGroupItemGrid))
+                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, NAME_OF_METHOD:=NameOf(Refresh_ModelGroupItemGrid))
                 Catch ex As Exception
-                    _cfg.SetAbortAndClose(ex, End_Sub:=NameOf(Refresh_ModelGroupItemGrid))
+                    _cfg.SetAbortAndClose(ex, NAME_OF_METHOD:=NameOf(Refresh_ModelGroupItemGrid))
                 Finally
                     If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
                 End Try
@@ -776,9 +776,9 @@ Namespace ServiceContract.Details
                     .ServiceItemGrid.ControlPermissions.ApplyPermissionType()
 
                 Catch ex As ScreenDataException
-                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, End_Sub:=NameOf(Refresh_ServiceItemGrid))
+                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, NAME_OF_METHOD:=NameOf(Refresh_ServiceItemGrid))
                 Catch ex As Exception
-                    _cfg.SetAbortAndClose(ex, End_Sub:=NameOf(Refresh_ServiceItemGrid))
+                    _cfg.SetAbortAndClose(ex, NAME_OF_METHOD:=NameOf(Refresh_ServiceItemGrid))
                 Finally
                     If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
                 End Try
@@ -877,9 +877,9 @@ Namespace ServiceContract.Details
                     .ServiceContractItemGrid.ControlPermissions.ApplyPermissionType()
 
                 Catch ex As ScreenDataException
-                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, End_Sub:=NameOf(Refresh_ServiceContractItemGrid))
+                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, NAME_OF_METHOD:=NameOf(Refresh_ServiceContractItemGrid))
                 Catch ex As Exception
-                    _cfg.SetAbortAndClose(ex, End_Sub:=NameOf(Refresh_ServiceContractItemGrid))
+                    _cfg.SetAbortAndClose(ex, NAME_OF_METHOD:=NameOf(Refresh_ServiceContractItemGrid))
                 Finally
                     If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
                 End Try
@@ -976,9 +976,9 @@ Namespace ServiceContract.Details
                     .ServiceContractFileGrid.ControlPermissions.ApplyPermissionType()
 
                 Catch ex As ScreenDataException
-                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, End_Sub:=NameOf(Refresh_ServiceContractFileGrid))
+                    _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, NAME_OF_METHOD:=NameOf(Refresh_ServiceContractFileGrid))
                 Catch ex As Exception
-                    _cfg.SetAbortAndClose(ex, End_Sub:=NameOf(Refresh_ServiceContractFileGrid))
+                    _cfg.SetAbortAndClose(ex, NAME_OF_METHOD:=NameOf(Refresh_ServiceContractFileGrid))
                 Finally
                     If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
                 End Try
@@ -1066,9 +1066,9 @@ Namespace ServiceContract.Details
 
                 End With
             Catch ex As ScreenDataException
-                _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, End_Sub:=NameOf(RefreshTabFilters_ModelGroupTab))
+                _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, NAME_OF_METHOD:=NameOf(RefreshTabFilters_ModelGroupTab))
             Catch ex As Exception
-                _cfg.SetAbortAndClose(ex, End_Sub:=NameOf(RefreshTabFilters_ModelGroupTab))
+                _cfg.SetAbortAndClose(ex, NAME_OF_METHOD:=NameOf(RefreshTabFilters_ModelGroupTab))
             Finally
                 If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
@@ -1112,9 +1112,9 @@ Namespace ServiceContract.Details
 
                 End With
             Catch ex As ScreenDataException
-                _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, End_Sub:=NameOf(RefreshTabFilters_ModelGroupItemTab))
+                _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, NAME_OF_METHOD:=NameOf(RefreshTabFilters_ModelGroupItemTab))
             Catch ex As Exception
-                _cfg.SetAbortAndClose(ex, End_Sub:=NameOf(RefreshTabFilters_ModelGroupItemTab))
+                _cfg.SetAbortAndClose(ex, NAME_OF_METHOD:=NameOf(RefreshTabFilters_ModelGroupItemTab))
             Finally
                 If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
@@ -1156,9 +1156,9 @@ Namespace ServiceContract.Details
 
                 End With
             Catch ex As ScreenDataException
-                _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, End_Sub:=NameOf(RefreshTabFilters_ServiceItemTab))
+                _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, NAME_OF_METHOD:=NameOf(RefreshTabFilters_ServiceItemTab))
             Catch ex As Exception
-                _cfg.SetAbortAndClose(ex, End_Sub:=NameOf(RefreshTabFilters_ServiceItemTab))
+                _cfg.SetAbortAndClose(ex, NAME_OF_METHOD:=NameOf(RefreshTabFilters_ServiceItemTab))
             Finally
                 If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try
@@ -1178,9 +1178,9 @@ Namespace ServiceContract.Details
 
                 End With
             Catch ex As ScreenDataException
-                _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, End_Sub:=NameOf(RefreshTabFilters_ServiceContractItemTab))
+                _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, NAME_OF_METHOD:=NameOf(RefreshTabFilters_ServiceContractItemTab))
             Catch ex As Exception
-                _cfg.SetAbortAndClose(ex, End_Sub:=NameOf(RefreshTabFilters_ServiceContractItemTab))
+                _cfg.SetAbortAndClose(ex, NAME_OF_METHOD:=NameOf(RefreshTabFilters_ServiceContractItemTab))
             Finally
                 If _cfg.IsAbortAndClose Then MainForm.ScreenCriticalError(_cfg)
             End Try

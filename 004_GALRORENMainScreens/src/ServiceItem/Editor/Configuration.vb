@@ -99,11 +99,11 @@ Public Class Configuration
 
         Catch ex As Common.Structures.ScreenDataException
 
-            Me.SetAbortAndClose(exception:=ex, logMessage:=ex.Message, parameterText:=ex.ParameterText, userErrorMessage:=ex.UserErrorMessage, caller:="Initialise")
+            Me.SetAbortAndClose(ex:=ex, message:=ex.Message, parameterText:=ex.ParameterText, userErrorMessage:=ex.UserErrorMessage, NAME_OF_METHOD:="Initialise")
 
         Catch ex As Exception
 
-            Me.SetAbortAndClose(exception:=ex, caller:="Initialise")
+            Me.SetAbortAndClose(ex:=ex, NAME_OF_METHOD:="Initialise")
 
         Finally
 
@@ -176,7 +176,7 @@ Public Class Configuration
 
             Me.IsContentShowing = True
 
-            _businessLogic.Main_RefreshControlPermissions()
+            _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             Me.Fields.HeaderPanelSubTitleLabel.Caption = _dataBinder.GetScreenSubTitle()
 
@@ -188,11 +188,11 @@ Public Class Configuration
 
         Catch ex As Common.Structures.ScreenDataException
 
-            Me.SetAbortAndClose(exception:=ex, logMessage:=ex.Message, parameterText:=ex.ParameterText, userErrorMessage:=ex.UserErrorMessage, caller:="Refresh")
+            Me.SetAbortAndClose(ex:=ex, message:=ex.Message, parameterText:=ex.ParameterText, userErrorMessage:=ex.UserErrorMessage, NAME_OF_METHOD:="Refresh")
 
         Catch ex As Exception
 
-            Me.SetAbortAndClose(exception:=ex, caller:="Refresh")
+            Me.SetAbortAndClose(ex:=ex, NAME_OF_METHOD:="Refresh")
 
         Finally
 

@@ -120,7 +120,7 @@ Namespace ServiceItemFailureCategory.Editor
                 With _cfg.Fields
 
                     If .ServiceItemID.HasValue Then
-                        .ServiceContractID = APSV.DataLayer.ServiceItem.Get(.ServiceItemID).GetSingleValue(Of Integer?)(ServiceItem.Fields.SERVICECONTRACTID, True)
+                        .ServiceContractID = APSV.DataLayer.ServiceItem.Get(.ServiceItemID).GetSingleValue(Of Integer?)(DAL.Silos.ServiceItem.Fields.SERVICECONTRACTID, True)
                     Else
                         .ServiceContractID = Nothing
                     End If
@@ -129,13 +129,13 @@ Namespace ServiceItemFailureCategory.Editor
                     ServiceContractID_TextChanged(sender, e)
 
                     If .ServiceItemID.HasValue Then
-                        .ServiceItemFullName = APSV.DataLayer.ServiceItem.Get(.ServiceItemID).GetSingleValue(Of String)(ServiceItem.Fields.SERVICEITEMFULLNAME, True)
+                        .ServiceItemFullName = APSV.DataLayer.ServiceItem.Get(.ServiceItemID).GetSingleValue(Of String)(DAL.Silos.ServiceItem.Fields.SERVICEITEMFULLNAME, True)
                     Else
                         .ServiceItemFullName = Nothing
                     End If
 
                     If .ServiceItemID.HasValue Then
-                        .ServiceItemTypeID = APSV.DataLayer.ServiceItem.Get(.ServiceItemID).GetSingleValue(Of Integer?)(ServiceItem.Fields.SERVICEITEMTYPEID, True)
+                        .ServiceItemTypeID = APSV.DataLayer.ServiceItem.Get(.ServiceItemID).GetSingleValue(Of Integer?)(DAL.Silos.ServiceItem.Fields.SERVICEITEMTYPEID, True)
                     Else
                         .ServiceItemTypeID = Nothing
                     End If
@@ -361,7 +361,7 @@ Namespace ServiceItemFailureCategory.Editor
                 With _cfg.Fields
 
                     If .ServiceContractID.HasValue Then
-                        .HasProcessedAssetServiceItem = APSV.DataLayer.ServiceContract.Get(.ServiceContractID).GetSingleValue(Of Boolean)(ServiceContract.Fields.HASPROCESSEDASSETSERVICEITEM, True)
+                        .HasProcessedAssetServiceItem = APSV.DataLayer.ServiceContract.Get(.ServiceContractID).GetSingleValue(Of Boolean)(DAL.Silos.ServiceContract.Fields.HASPROCESSEDASSETSERVICEITEM, True)
                     Else
                         .HasProcessedAssetServiceItem = False
                     End If

@@ -7,6 +7,9 @@ Namespace ServiceItem_Copy.Editor
         Public Property CacheItem As GALROREN.Common.DAL.Framework.CacheItem
         Public Property FromServiceContractIDComboBox_CACHEITEM As GALROREN.Common.DAL.Framework.CacheItem
 
+        ' The security group the screen's permission check names; its controls use the same group.
+        Public Const SecurityContextName As String = "Service Contracts"
+
         ''' <summary>
         ''' Returns False when the contract cache item is missing, gone or expired. The combo list
         ''' is checked only when loaded, and stale items are cleared so the next refresh reloads

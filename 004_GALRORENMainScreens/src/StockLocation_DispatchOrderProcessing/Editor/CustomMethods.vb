@@ -64,7 +64,7 @@ Public Class CustomMethods
                                 Return New CustomMethodError("An existing Dispatch Pallet was found which matches your requirements. Please use this Suggested Dispatch Pallet instead")
                             End If
                         Else
-                            Return New CustomMethodError(procResult:=result, locationDescription:="Main_AddStockLocationButton_Click")
+                            Return New CustomMethodError(procResult:=result, methodName:="Main_AddStockLocationButton_Click")
                         End If
                     Else
 
@@ -92,10 +92,10 @@ Public Class CustomMethods
         With _cfg.Fields
             Dim procResult As CacheItem = APSV.DataLayer.StockLocation_SuggestedDispatchPallet.Get(Nothing, .DispatchOrderID, .StockCageStockLocationID, Nothing)
 
-            If Not procResult.Success Then Return New CustomMethodError(procResult, locationDescription:="SetSuggestedStockLocationName")
+            If Not procResult.Success Then Return New CustomMethodError(procResult, methodName:="SetSuggestedStockLocationName")
             ' Zero rows clears the suggestion. More than one row is an error and leaves the
             ' current suggestion unchanged.
-            If Not procResult.IsEmpty AndAlso Not procResult.IsSingleRow Then Return New CustomMethodSingleRowDataError(cacheItem:=procResult, locationDescription:="SetSuggestedStockLocationName")
+            If Not procResult.IsEmpty AndAlso Not procResult.IsSingleRow Then Return New CustomMethodSingleRowDataError(cacheItem:=procResult, methodName:="SetSuggestedStockLocationName")
 
             If Not procResult.IsEmpty Then
                 .SuggestedDispatchPalletStockLocationID = procResult.Data.Rows(0).Field(Of Integer?)(StockLocation_SuggestedDispatchPallet.Fields.DISPATCHPALLETSTOCKLOCATIONID)
@@ -132,7 +132,7 @@ Public Class CustomMethods
             Else
                 Dim result As ProcResult = APSV.DataLayer.DispatchOrder_CalcTotals.Execute(.DispatchOrderID, False, Nothing)
 
-                If Not result.Success Then Return New CustomMethodError(procResult:=result, locationDescription:="ScreenClosed")
+                If Not result.Success Then Return New CustomMethodError(procResult:=result, methodName:="ScreenClosed")
             End If
 
             Return New CustomMethodSuccess()

@@ -69,7 +69,7 @@ Namespace StockLocation_DispatchOrderProcessing.Editor
             If _f.StockLocationID IsNot Nothing Then
                 ' When StockLocationID is set, each value is read from the cached item. Otherwise
                 ' values come from the spawn parameters or the stock cage record.
-                _f.DispatchOrderID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockLocation_StockCage.Fields.DISPATCHORDERID)
+                _f.DispatchOrderID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.StockLocation_StockCage.Fields.DISPATCHORDERID)
             End If
             If _f.StockLocationID Is Nothing AndAlso Not _cfg.IsInitialised Then
                 ' Spawn parameters are used only before initialisation. A later refresh with no
@@ -78,62 +78,62 @@ Namespace StockLocation_DispatchOrderProcessing.Editor
             End If
 
             If _f.StockLocationID IsNot Nothing Then
-                _f.StockCageStockLocationID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockLocation_StockCage.Fields.STOCKCAGESTOCKLOCATIONID)
+                _f.StockCageStockLocationID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.StockLocation_StockCage.Fields.STOCKCAGESTOCKLOCATIONID)
             End If
             If _f.StockLocationID Is Nothing AndAlso Not _cfg.IsInitialised Then
                 _f.StockCageStockLocationID = _cfg.SpawnParameters.StockCageStockLocationID
             End If
 
             If _f.StockLocationID IsNot Nothing Then
-                _f.LocationID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockLocation_StockCage.Fields.LOCATIONID)
+                _f.LocationID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.StockLocation_StockCage.Fields.LOCATIONID)
             End If
             ' The fallbacks below need StockCageStockLocationID, which is set above, so these
             ' blocks must stay in this order. Each fallback line fetches the stock cage record
             ' separately.
             If _f.StockLocationID Is Nothing AndAlso _f.StockCageStockLocationID IsNot Nothing Then
-                _f.LocationID = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of Integer?)(StockLocation_StockCage.Fields.LOCATIONID)
+                _f.LocationID = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of Integer?)(DAL.Silos.StockLocation_StockCage.Fields.LOCATIONID)
             End If
 
             If _f.StockLocationID IsNot Nothing Then
-                _f.TrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockLocation_StockCage.Fields.TRAFFICLIGHTID)
+                _f.TrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.StockLocation_StockCage.Fields.TRAFFICLIGHTID)
             End If
             If _f.StockLocationID Is Nothing AndAlso _f.StockCageStockLocationID IsNot Nothing Then
-                _f.TrafficLightID = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of Integer?)(StockLocation_StockCage.Fields.TRAFFICLIGHTID)
+                _f.TrafficLightID = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of Integer?)(DAL.Silos.StockLocation_StockCage.Fields.TRAFFICLIGHTID)
             End If
 
             If _f.StockLocationID IsNot Nothing Then
-                _f.HandlingUnitStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockLocation_StockCage.Fields.HANDLINGUNITSTOCKLOCATIONNAME)
+                _f.HandlingUnitStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(DAL.Silos.StockLocation_StockCage.Fields.HANDLINGUNITSTOCKLOCATIONNAME)
             End If
             If _f.StockLocationID Is Nothing AndAlso _f.StockCageStockLocationID IsNot Nothing Then
-                _f.HandlingUnitStockLocationNameTextBox.Value = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of String)(StockLocation_StockCage.Fields.HANDLINGUNITSTOCKLOCATIONNAME)
+                _f.HandlingUnitStockLocationNameTextBox.Value = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of String)(DAL.Silos.StockLocation_StockCage.Fields.HANDLINGUNITSTOCKLOCATIONNAME)
             End If
 
             If _f.StockLocationID IsNot Nothing Then
-                _f.LayerCountTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockLocation_StockCage.Fields.LAYERCOUNT)
+                _f.LayerCountTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.StockLocation_StockCage.Fields.LAYERCOUNT)
             End If
             If _f.StockLocationID Is Nothing AndAlso _f.StockCageStockLocationID IsNot Nothing Then
-                _f.LayerCountTextBox.Value = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of Integer?)(StockLocation_StockCage.Fields.LAYERCOUNT)
+                _f.LayerCountTextBox.Value = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of Integer?)(DAL.Silos.StockLocation_StockCage.Fields.LAYERCOUNT)
             End If
 
             If _f.StockLocationID IsNot Nothing Then
-                _f.StockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockLocation_StockCage.Fields.STOCKLOCATIONNAME)
+                _f.StockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(DAL.Silos.StockLocation_StockCage.Fields.STOCKLOCATIONNAME)
             End If
             If _f.StockLocationID Is Nothing AndAlso _f.StockCageStockLocationID IsNot Nothing Then
-                _f.StockLocationNameTextBox.Value = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of String)(StockLocation_StockCage.Fields.STOCKLOCATIONNAME)
+                _f.StockLocationNameTextBox.Value = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of String)(DAL.Silos.StockLocation_StockCage.Fields.STOCKLOCATIONNAME)
             End If
 
             If _f.StockLocationID IsNot Nothing Then
-                _f.StockLocationStatusNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockLocation_StockCage.Fields.STOCKLOCATIONSTATUSNAME)
+                _f.StockLocationStatusNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(DAL.Silos.StockLocation_StockCage.Fields.STOCKLOCATIONSTATUSNAME)
             End If
             If _f.StockLocationID Is Nothing AndAlso _f.StockCageStockLocationID IsNot Nothing Then
-                _f.StockLocationStatusNameTextBox.Value = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of String)(StockLocation_StockCage.Fields.STOCKLOCATIONSTATUSNAME)
+                _f.StockLocationStatusNameTextBox.Value = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of String)(DAL.Silos.StockLocation_StockCage.Fields.STOCKLOCATIONSTATUSNAME)
             End If
 
             If _f.StockLocationID IsNot Nothing Then
-                _f.StockLocationStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockLocation_StockCage.Fields.STOCKLOCATIONSTOCKLOCATIONNAME)
+                _f.StockLocationStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(DAL.Silos.StockLocation_StockCage.Fields.STOCKLOCATIONSTOCKLOCATIONNAME)
             End If
             If _f.StockLocationID Is Nothing AndAlso _f.StockCageStockLocationID IsNot Nothing Then
-                _f.StockLocationStockLocationNameTextBox.Value = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of String)(StockLocation_StockCage.Fields.STOCKLOCATIONSTOCKLOCATIONNAME)
+                _f.StockLocationStockLocationNameTextBox.Value = APSV.DataLayer.StockLocation_StockCage.Get(_f.StockCageStockLocationID).GetSingleValue(Of String)(DAL.Silos.StockLocation_StockCage.Fields.STOCKLOCATIONSTOCKLOCATIONNAME)
             End If
 
             WFSV.IsSuppressEvents = False

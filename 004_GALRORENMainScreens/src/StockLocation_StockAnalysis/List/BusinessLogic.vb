@@ -130,7 +130,7 @@ Public Class BusinessLogic
                     ' A width of zero on the expanded filter panel column means the panel is
                     ' collapsed, so F4 highlights the expand button; otherwise it highlights the
                     ' collapse button.
-                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                         _cfg.Fields.FilterPanelExpandButton.Highlight()
                     Else
                         _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -354,7 +354,7 @@ Public Class BusinessLogic
 
 		' Focus moves to the first control of the content panel. FindPanelById must return a
 		' TableLayoutPanel with at least one control, or the cast or Controls(0) throws.
-		_cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
+		_cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
 	End Sub
 
 #End Region

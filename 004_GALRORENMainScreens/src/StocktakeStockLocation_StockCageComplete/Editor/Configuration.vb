@@ -151,7 +151,7 @@ Namespace StocktakeStockLocation_StockCageComplete.Editor
           End If
         End If
 
-        _businessLogic.Main_RefreshControlPermissions()
+        _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
         Me.Fields.HeaderPanelSubTitleLabel.Caption = Me.DataBinder.GetScreenSubTitle
 
         _businessLogic.RefreshState()

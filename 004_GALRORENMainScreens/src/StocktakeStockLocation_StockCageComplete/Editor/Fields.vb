@@ -25,9 +25,9 @@ Public Class Fields
 
 #Region "Header Controls"
 
-    Public Property HeaderPanelTitleLabel() As Label Implements IHasHeaderPanelTitleLabel.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel() As Label Implements IHasHeaderPanelSubTitleLabel.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel() As Label Implements IHasHeaderPanelUserInfoLabel.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel() As Label
+    Public Property HeaderPanelSubTitleLabel() As Label
+    Public Property HeaderPanelUserInfoLabel() As Label
 
 #End Region
 
@@ -39,8 +39,8 @@ Public Class Fields
 
 #Region "Main Action Controls"
 
-    Public Property MainSaveButton() As Button Implements IHasMainSaveButton.MainSaveButton
-    Public Property MainCancelButton() As Button Implements IHasMainCancelButton.MainCancelButton
+    Public Property MainSaveButton() As Button
+    Public Property MainCancelButton() As Button
 
 #End Region
 

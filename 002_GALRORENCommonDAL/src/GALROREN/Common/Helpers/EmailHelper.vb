@@ -9,7 +9,7 @@ Namespace Global.GALROREN.Common.Helpers
   ''' <summary>
   ''' Builds one e-mail (subject, HTML body, recipients, attachments) and sends it through the SMTP
   ''' server of a RemoteServer row (MainEmail, 1, unless another is given): SERVERNAME, PORT,
-  ''' USERNAME, LOGINPASSWORD, ISSECURE, and DISPLAYNAME / ADMINNAME as the sender.
+  ''' USERNAME, LOGINPASSWORD, ISSECURE, and USERNAME (else ADMINNAME) / DISPLAYNAME as the sender.
   ''' </summary>
   Public Class EmailHelper
 
@@ -122,7 +122,7 @@ Namespace Global.GALROREN.Common.Helpers
         Try
           APSV.ShowEmailHourGlass?.Invoke()
           Using message As New MailMessage
-            Dim sender As String = If(fromAddress, If(row.Field(Of String)(DAL.Silos.RemoteServer.Fields.ADMINNAME), row.Field(Of String)(DAL.Silos.RemoteServer.Fields.USERNAME)))
+            Dim sender As String = If(fromAddress, If(row.Field(Of String)(DAL.Silos.RemoteServer.Fields.USERNAME), row.Field(Of String)(DAL.Silos.RemoteServer.Fields.ADMINNAME)))
             message.From = New MailAddress(sender, row.Field(Of String)(DAL.Silos.RemoteServer.Fields.DISPLAYNAME))
             If _replyToAddress IsNot Nothing Then message.ReplyToList.Add(_replyToAddress)
             _to.ForEach(Sub(a) message.To.Add(a))

@@ -1,0 +1,28 @@
+Imports GALROREN.Common.DAL.Framework
+Imports GALROREN.Common.Helpers
+
+Namespace AssetType.List
+
+Module Grid_DATA
+
+    Public Property CacheItem As CacheItem
+
+    ''' <summary>
+    ''' An expired or vanished cache item is cleared so the next load fetches it again; an expiry
+    ''' equal to now counts as expired. Written after Manufacturer.List, the same grid-edit screen.
+    ''' </summary>
+    Public Function IsValid() As Boolean
+        If CacheItem Is Nothing Then
+            Return False
+        ElseIf Not APSV.DataLayer.AssetType.CacheExists(CacheItem.CacheItemID) Or
+          CacheItem.ExpiryDateTime <= Date.Now Then
+            CacheItem = Nothing
+            Return False
+        Else
+            Return True
+        End If
+    End Function
+
+End Module
+
+End Namespace
