@@ -1069,6 +1069,13 @@ Namespace Constants
             VELDEVIK = 23
             QualaNex = 24
             SG = 25
+            UK_DRMS = 26
+            US_DRMS = 27
+            LegacyWebApp = 28
+            PortalWebApp = 29
+            FURNITURE_STORAGE = 30
+            Archive = 31
+            Lite = 32
         End Enum
 
         ''' <summary>
@@ -3345,6 +3352,8 @@ Namespace Constants
             Internal = 1
             ClientInternal = 2
             ThirdParty = 3
+            ''' <summary>A new role's default type (DBUserRole.List): the internal one.</summary>
+            Standard = Internal
         End Enum
 
         ''' <summary>

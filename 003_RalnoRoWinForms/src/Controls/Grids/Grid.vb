@@ -157,8 +157,13 @@ Namespace Controls.Grids
             IsDirty = False
         End Sub
 
-        Public ReadOnly Property CurrentRow As GridRow
+        ''' <summary>
+        ''' The row the cursor is on. Screens pass True where they check the row live (an unfinished
+        ''' edit must still count, e.g. to block saving): the cell being edited is committed first.
+        ''' </summary>
+        Public ReadOnly Property CurrentRow(Optional isLive As Boolean = False) As GridRow
             Get
+                If isLive Then TelerikGrid.EndEdit()
                 Dim index = TelerikGrid.CurrentRowIndex
                 Return If(index < 0, Nothing, New GridRow(Me, index))
             End Get

@@ -44,7 +44,7 @@ Namespace Address.Editor
 
       ' The rights check runs before any part is built. Only AccessDenied stops the screen; any
       ' other permission type carries on.
-      Dim accessType = WFSV.CurrentUser.SecurityContext.GetPermissionType("Clients", includeAllowAllInPermission:=False)
+      Dim accessType = WFSV.CurrentUser.SecurityContext.GetPermissionType("Clients")
       If accessType = RalnoRo.WinForms.Security.PermissionType.AccessDenied Then
         Me.AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", "Clients"), "You do not have permission to access to this screen")
         Exit Sub

@@ -22,11 +22,11 @@ Public Class DataBinder
                 'GRID DATA : Fetch'
                 '****************************************************************************************'
                 RefreshGridCombos_Grid()
-                Grid_DATA.CacheItem = GALROREN.Common.Helpers.APSV.DataLayer.AssetModel.Get(AssetTypeIDFilterValue:=.AssetTypeIDFilterComboBox.SelectedValue,
-                                                                                       AssetModelNameFilterValue:=.AssetModelNameFilterTextBox.Value,
-                                                             IsActiveFilterValue:=.IsActiveFilterCheckBox.IsChecked,
-                                                             HazardGroupIDFilterValue:=.HazardGroupIDFilterComboBox.SelectedValue,
-                                                             SmartMeterGroupIDFilterValue:=.SmartMeterGroupIDFilterComboBox.SelectedValue
+                Grid_DATA.CacheItem = GALROREN.Common.Helpers.APSV.DataLayer.AssetModel.Get(AssetTypeID:=.AssetTypeIDFilterComboBox.SelectedValue,
+                                                                                       AssetModelName:=.AssetModelNameFilterTextBox.Value,
+                                                             IsActive:=.IsActiveFilterCheckBox.IsChecked,
+                                                             HazardGroupID:=.HazardGroupIDFilterComboBox.SelectedValue,
+                                                             SmartMeterGroupID:=.SmartMeterGroupIDFilterComboBox.SelectedValue
                                                              )
                 ' A failed fetch is turned into a ScreenDataException, so the handler below can
                 ' abort and close the screen with the server's message.

@@ -15,8 +15,8 @@ Partial Public Class BusinessLogic
     Protected Function GetState() As State
         Dim fields = _cfg.Fields 'for more readable code
         Return New State(
-                        isClientEmpty:=Not fields.ClientID.HasValue,
-                        isClientSelected:=fields.ClientID.HasValue)
+                        Add:=Not fields.ClientID.HasValue,
+                        Edit:=fields.ClientID.HasValue)
     End Function
 
 #End Region

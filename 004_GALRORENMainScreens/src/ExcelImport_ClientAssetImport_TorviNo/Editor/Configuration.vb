@@ -88,7 +88,7 @@ Namespace ExcelImport_ClientAssetImport_TorviNo.Editor
 
             ' Only NoAccess on this group blocks the screen. Any other permission type lets it
             ' open, and finer limits come from each control's ControlPermissions.
-            If WFSV.CurrentUser.SecurityContext.GetPermissionType(sGroupName:="Import TorviNo Asset Owner Library") = RalnoRo.WinForms.Security.PermissionType.NoAccess Then
+            If WFSV.CurrentUser.SecurityContext.GetPermissionType(securityGroupName:="Import TorviNo Asset Owner Library") = RalnoRo.WinForms.Security.PermissionType.NoAccess Then
                 Me.AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", "Import TorviNo Asset Owner Library"), "You do not have permission to access to this screen", "Initialise")
                 Exit Sub
             End If

@@ -77,9 +77,9 @@ Namespace InvoiceLineType.List
 		Public Sub Grid_ButtonClick(ByVal sender As System.Object, ByVal buttonName As String, ByVal row As RalnoRo.WinForms.Controls.Grids.GridRow)
 			With _cfg.Fields
 				Select Case buttonName
-					Case .Grid_Columns.COLUMN_EDITINVOICELINETYPEBUTTON.Name
+					Case .Grid_Columns.EditInvoiceLineTypeButton.Name
 						If row.Value(.Grid_Columns.InvoiceLineTypeID) IsNot Nothing Then
-							Dim result As RalnoRo.WinForms.Layout.Screens.ScreenResult = RalnoRo.WinForms.Base.App.MainForm.OpenDialog(GetType(InvoiceLineType.Editor.Configuration), New InvoiceLineType.Editor.SpawnParameters() With {.InvoiceLineTypeID = row.Value(.Grid_Columns.InvoiceLineTypeID)})
+							Dim result As RalnoRo.WinForms.Layout.Screens.ScreenResult = RalnoRo.WinForms.Base.App.MainForm.OpenDialog(GetType(InvoiceLineType.Editor.Configuration), New InvoiceLineType.Editor.SpawnParameters() With {.InvoiceLineTypeID = row.Value(Fields.Grid_Columns.InvoiceLineTypeID)})
 							If result.Result <> DialogResult.Cancel OrElse result.HasRowVersionValidation Then _cfg.Refresh()
 						End If
 				End Select
@@ -95,7 +95,7 @@ Namespace InvoiceLineType.List
 			With _cfg.Fields
 				If .Grid_Columns.EditInvoiceLineTypeButton.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Full OrElse _
 					(.Grid_Columns.EditInvoiceLineTypeButton.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Edit AndAlso Not .Grid_Columns.EditInvoiceLineTypeButton.IsDataAction AndAlso Not .Grid_Columns.EditInvoiceLineTypeButton.ControlPermissions.IsModal) Then
-					Grid_ButtonClick(sender, Fields.Grid_Columns.COLUMN_EDITINVOICELINETYPEBUTTON.NAME, row)
+					Grid_ButtonClick(sender, Fields.Grid_Columns.EditInvoiceLineTypeButton.NAME, row)
 				End If
 			End With
 		End Sub

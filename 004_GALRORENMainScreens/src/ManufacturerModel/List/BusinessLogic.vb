@@ -61,7 +61,7 @@ Namespace ManufacturerModel.List
 
                         ' A filter column width of 0 means the panel is collapsed, so F4
                         ' highlights Expand; otherwise it highlights Collapse.
-                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                             _cfg.Fields.FilterPanelExpandButton.Highlight()
                         Else
                             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -277,7 +277,7 @@ Namespace ManufacturerModel.List
             App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
             ' After collapsing, focus moves into the content panel, starting from its first
             ' control.
-            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
+            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
 
         End Sub
         Public Sub ExpandFilterButton_Click(sender As Object, e As System.EventArgs)

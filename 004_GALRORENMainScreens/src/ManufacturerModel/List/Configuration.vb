@@ -51,7 +51,7 @@ Namespace ManufacturerModel.List
         ''' </summary>
         Friend ReadOnly Property Screen
             Get
-                Return ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL)
+                Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
             End Get
         End Property
 
@@ -169,14 +169,14 @@ Namespace ManufacturerModel.List
             WFSV.IsSuppressEvents = True ' Stop all events firing
 
             ' Clear down cache item
-            Helpers.FILTER_PANEL_DATA.AssetTypeID_CACHEITEM = Nothing
-            Helpers.FILTER_PANEL_DATA.AssetModelID_CACHEITEM = Nothing
-            Helpers.FILTER_PANEL_DATA.ManufacturerID_CACHEITEM = Nothing
+            FILTER_PANEL_DATA.AssetTypeID_CACHEITEM = Nothing
+            FILTER_PANEL_DATA.AssetModelID_CACHEITEM = Nothing
+            FILTER_PANEL_DATA.ManufacturerID_CACHEITEM = Nothing
             ' Clear down cache items
-            Helpers.Grid_DATA.CacheItem = Nothing
-            Helpers.Grid_DATA.AssetTypeID_CACHEITEM = Nothing
-            Helpers.Grid_DATA.AssetModelID_CACHEITEM = Nothing
-            Helpers.Grid_DATA.ManufacturerID_CACHEITEM = Nothing
+            Grid_DATA.CacheItem = Nothing
+            Grid_DATA.AssetTypeID_CACHEITEM = Nothing
+            Grid_DATA.AssetModelID_CACHEITEM = Nothing
+            Grid_DATA.ManufacturerID_CACHEITEM = Nothing
 
             Me.Fields.Grid.Clear()
 
@@ -196,7 +196,7 @@ Namespace ManufacturerModel.List
                 Me.Fields.Tabs.SuspendDrawing()
                 ' Main filters are reloaded on the first pass, after unsaved edits, or when the
                 ' cached filter panel data no longer matches the fields.
-                If (Not IsInitialised OrElse _dataBinder.IsDirty OrElse Not Helpers.FILTER_PANEL_DATA.IsValid(Me.Fields)) Then
+                If (Not IsInitialised OrElse _dataBinder.IsDirty OrElse Not FILTER_PANEL_DATA.IsValid(Me.Fields)) Then
                     _dataBinder.RefreshMainFilters()
                 End If
 
@@ -235,7 +235,7 @@ Namespace ManufacturerModel.List
                 End Select
 
                 ' Show/Hide filter panel
-                ScreenWindow.ScreenPanel.FindPanelById(View.FILTER_PANEL).ResetScrollbars()
+                ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
 
                 SelectInitialControl()
 
@@ -330,12 +330,12 @@ Namespace ManufacturerModel.List
         Friend Sub SelectFirstFilter()
             ' Starting from the collapse button puts focus on the first tab-stop filter control
             ' after it in the expanded filter panel.
-            DirectCast(ScreenWindow.ScreenPanel.FindPanelById(View.EXPANDED_FILTER_PANEL), Control).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+            DirectCast(ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL), Control).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
         End Sub
 
         Friend Sub SetContentPanelVisibility(isVisible As Boolean)
             With Me.Fields
-                Dim contentPanel = App.MainForm.ScreenDock.GetLayoutPanel(View.CONTENT_PANEL)
+                Dim contentPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 
                 ' If the content panel is not docked, neither its visibility nor the collapse
                 ' button permission changes.

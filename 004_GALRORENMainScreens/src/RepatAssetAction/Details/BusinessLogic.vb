@@ -745,9 +745,9 @@ Namespace RepatAssetAction.Details
                 If .RepatAssetActionID IsNot Nothing Then
                     ' Counts come from the cached screen data. For example, 3 gives "Assets (3)",
                     ' and a Nothing count concatenates as an empty string, giving "Assets ()".
-                    .Tabs.SetCaption("SalesOrderLine", "Assets (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(RepatAssetAction.Fields.SALESORDERLINECHANGELOGCOUNT, True) & ")")
-                    .Tabs.SetCaption("RepatAssetAction_ValidImport", "Valid Rows (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(RepatAssetAction.Fields.REPATASSETACTIONIMPORT_VALIDCOUNT, True) & ")")
-                    .Tabs.SetCaption("RepatAssetAction_InvalidImport", "Invalid Rows (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(RepatAssetAction.Fields.REPATASSETACTIONIMPORT_INVALIDCOUNT, True) & ")")
+                    .Tabs.SetCaption("SalesOrderLine", "Assets (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.RepatAssetAction.Fields.SALESORDERLINECHANGELOGCOUNT, True) & ")")
+                    .Tabs.SetCaption("RepatAssetAction_ValidImport", "Valid Rows (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.RepatAssetAction.Fields.REPATASSETACTIONIMPORT_VALIDCOUNT, True) & ")")
+                    .Tabs.SetCaption("RepatAssetAction_InvalidImport", "Invalid Rows (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.RepatAssetAction.Fields.REPATASSETACTIONIMPORT_INVALIDCOUNT, True) & ")")
                 Else
                     .Tabs.SetCaption("SalesOrderLine", "Assets")
                     .Tabs.SetCaption("RepatAssetAction_ValidImport", "Valid Rows")
@@ -836,9 +836,9 @@ Namespace RepatAssetAction.Details
             If Not cacheItem.Data.IsSingleRow Then Return New CustomMethodSingleRowDataError(cacheItem)
 
             Dim result As JobHelperResult = New BlobStorageHelper(5, Nothing).DownloadFile(
-                               cacheItem.Data.Rows(0).Field(Of String)(FileRef.Fields.FILESTORAGENAME),
-                               cacheItem.Data.Rows(0).Field(Of String)(FileRef.Fields.FILENAME),
-                               cacheItem.Data.Rows(0).Field(Of String)(FileRef.Fields.FILEEXTENSION),
+                               cacheItem.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.FileRef.Fields.FILESTORAGENAME),
+                               cacheItem.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.FileRef.Fields.FILENAME),
+                               cacheItem.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.FileRef.Fields.FILEEXTENSION),
                                tempFolder)
             ' Only a critical error stops here; any other result still opens the Downloads folder.
             If result.IsCriticalError Then Return New CustomMethodError(result)

@@ -251,22 +251,22 @@ Namespace RepatAssetAction.Details
 				Select Case Fields.Tabs.SelectedTab
 
 					Case "Main"
-						If IsContentShowing Then _businessLogic.RefreshGrids_MainTab()
+						If IsContentShowing Then _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
 						' Skips the permission refresh when loading the grids has aborted the
 						' screen.
 						If IsAbortAndClose Then Exit Select
-						_businessLogic.Main_RefreshControlPermissions()
+						_businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
 					Case "SalesOrderLine"
-						If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderLineTab()
+						If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderLineTab(Nothing, Nothing)
 						If IsAbortAndClose Then Exit Select
 
 					Case "RepatAssetAction_ValidImport"
-						If IsContentShowing Then _businessLogic.RefreshGrids_RepatAssetAction_ValidImportTab()
+						If IsContentShowing Then _businessLogic.RefreshGrids_RepatAssetAction_ValidImportTab(Nothing, Nothing)
 						If IsAbortAndClose Then Exit Select
 
 					Case "RepatAssetAction_InvalidImport"
-						If IsContentShowing Then _businessLogic.RefreshGrids_RepatAssetAction_InvalidImportTab()
+						If IsContentShowing Then _businessLogic.RefreshGrids_RepatAssetAction_InvalidImportTab(Nothing, Nothing)
 						If IsAbortAndClose Then Exit Select
 
 				End Select

@@ -75,7 +75,7 @@ Namespace RepatAssetAction.Editor
 					If .ClientID.HasValue Then
 						' When the client ID is empty, the name is cleared instead of looked up,
 						' so a blank ID never reaches the client query.
-						.OwnerClientName = APSV.DataLayer.Client.Get(.ClientID).GetSingleValue(Of String)(Client.Fields.CLIENTNAME, True)
+						.OwnerClientName = APSV.DataLayer.Client.Get(.ClientID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Client.Fields.CLIENTNAME, True)
 					Else
 						.OwnerClientName = Nothing
 					End If

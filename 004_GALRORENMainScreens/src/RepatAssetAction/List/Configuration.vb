@@ -221,7 +221,7 @@ Public Class Configuration
 
                 Case "Grid"
 
-                    If IsContentShowing Then _businessLogic.RefreshGrids_GridTab()
+                    If IsContentShowing Then _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
 
                     ' Exiting skips the scrollbar, focus, menu and filter panel steps. The Finally
                     ' block still runs.

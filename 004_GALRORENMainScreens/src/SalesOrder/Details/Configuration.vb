@@ -346,7 +346,7 @@ Public Class Configuration
             _dataBinder.RefreshTabFilters_SalesOrderLineTab()
           End If
           IsScreenTabFilterRefreshInProgress = False
-          If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderLineTab()
+          If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderLineTab(Nothing, Nothing)
           ' Exit Sub inside Try still runs Finally, so an abort during the grid load is reported.
           ' The captions, permissions and ResumeDrawing after this point are skipped.
           If IsAbortAndClose Then Exit Sub
@@ -358,21 +358,21 @@ Public Class Configuration
             _dataBinder.RefreshTabFilters_SalesOrderTransferLineTab()
           End If
           IsScreenTabFilterRefreshInProgress = False
-          If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderTransferLineTab()
+          If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderTransferLineTab(Nothing, Nothing)
           If IsAbortAndClose Then Exit Sub
           _businessLogic.SalesOrderTransferLine_RefreshControlPermissions()
           SalesOrderTransferLineTab_IsInitialised = True
         Case "StockLocation_DeliveryPallet"
-          If IsContentShowing Then _businessLogic.RefreshGrids_StockLocation_DeliveryPalletTab()
+          If IsContentShowing Then _businessLogic.RefreshGrids_StockLocation_DeliveryPalletTab(Nothing, Nothing)
           If IsAbortAndClose Then Exit Sub
         Case "SalesOrderAssetType"
-          If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderAssetTypeTab()
+          If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderAssetTypeTab(Nothing, Nothing)
           If IsAbortAndClose Then Exit Sub
           _businessLogic.SalesOrderAssetType_RefreshControlPermissions()
         Case "InvoiceSettings"
           _businessLogic.InvoiceSettings_RefreshControlPermissions()
         Case "SalesOrderFile"
-          If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderFileTab()
+          If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderFileTab(Nothing, Nothing)
           If IsAbortAndClose Then Exit Sub
           _businessLogic.SalesOrderFile_RefreshControlPermissions()
         ' The audit trail has no refresh step here.

@@ -220,7 +220,7 @@ Public Class Configuration
       End If
       IsContentShowing = True
       ' Permissions and state are refreshed on every call, after any rebinding.
-      _businessLogic.Main_RefreshControlPermissions()
+      _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
       _businessLogic.RefreshState()
 
       SelectInitialControl()

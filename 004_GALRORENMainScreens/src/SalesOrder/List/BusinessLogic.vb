@@ -310,7 +310,7 @@ Namespace SalesOrder.List
 
 			' After collapsing, focus moves into the first control of the content panel so it does
 			' not stay on a hidden filter.
-			_cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
+			_cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
 
 		End Sub
 

@@ -271,7 +271,7 @@ Namespace SalesOrderLine_BatchDestruction.Details
 
                     Case "Main"
                         If IsContentShowing Then
-                            _businessLogic.RefreshGrids_MainTab()
+                            _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
                         End If
 
                         ' Leaving here still runs the Finally block, which reports the critical

@@ -283,7 +283,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
                 If Not FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Success Then
                     Throw New ScreenDataException(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM)
                 End If
-                .ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, Manufacturer.Fields.MANUFACTURERID, Manufacturer.Fields.MANUFACTURERNAME)
+                .ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERID, GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME)
 
                 FILTER_PANEL_DATA.CriticalFailureCategoryID_CACHEITEM = APSV.DataLayer.FailureCategory_List.Get(Nothing, False, Nothing, Nothing)
                 If Not FILTER_PANEL_DATA.CriticalFailureCategoryID_CACHEITEM.Success Then

@@ -228,7 +228,7 @@ Public Class Configuration : Inherits RalnoRo.WinForms.Base.Configuration
       Select Case Fields.Tabs.SelectedTab
         Case "Main"
           If IsContentShowing Then
-            _businessLogic.RefreshGrids_MainTab()
+            _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
           End If
           ' An abort raised by the grid refresh stops here; the Finally block still reports it.
           If IsAbortAndClose Then

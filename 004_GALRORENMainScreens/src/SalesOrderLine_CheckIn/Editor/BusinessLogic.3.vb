@@ -255,7 +255,7 @@ Namespace SalesOrderLine_CheckIn.Editor
                     ' Any serial number edit marks the record as changed before the control
                     ' permissions are recalculated.
                     _cfg.DataBinder.IsDirty = True
-                    Main_RefreshControlPermissions()
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                 End With
 
@@ -351,7 +351,7 @@ Namespace SalesOrderLine_CheckIn.Editor
                     ' The flags and the cleared fields must be in place before permissions and
                     ' state are refreshed, because both refreshes read them.
                     _cfg.DataBinder.IsDirty = True
-                    Main_RefreshControlPermissions()
+                    Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                     RefreshState()
 
                     ' this is where you add special code to handle populated stock locations

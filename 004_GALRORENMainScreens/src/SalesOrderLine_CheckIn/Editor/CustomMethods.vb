@@ -483,7 +483,7 @@ Public Class CustomMethods
             _cfg.BusinessLogic.IsLabelClientReq_TextChanged(sender, e)
 
             ' implement asset type & model Control Permissions
-            _cfg.BusinessLogic.Main_RefreshControlPermissions()
+            _cfg.BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             ' An unset requirement counts as not required here, so a photo taken earlier is
             ' dropped when the contract changes to one without a photo.

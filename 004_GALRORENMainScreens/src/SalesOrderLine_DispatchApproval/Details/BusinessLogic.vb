@@ -132,7 +132,7 @@ Public Class BusinessLogic
                     ' A zero-width filter column means the panel is collapsed, so F4 highlights
                     ' the expand button. Otherwise it highlights the collapse button. F4 only
                     ' highlights and does not toggle the panel.
-                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                         _cfg.Fields.FilterPanelExpandButton.Highlight()
                     Else
                         _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -415,7 +415,7 @@ Public Class BusinessLogic
     ''' </summary>
     Public Sub CollapseFilterButton_Click(sender As System.Object, e As System.EventArgs)
         App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
-        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing), System.Windows.Forms.TableLayoutPanel).Controls(0), True)
+        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), System.Windows.Forms.TableLayoutPanel).Controls(0), True)
     End Sub
 
     Public Sub ExpandFilterButton_Click(sender As System.Object, e As System.EventArgs)

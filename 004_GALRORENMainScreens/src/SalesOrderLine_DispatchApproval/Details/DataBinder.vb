@@ -78,7 +78,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
                 'Set the displayed value of controls
                 'About to set the ConsignmentClientID value.
                 If .DispatchOrderID IsNot Nothing Then
-                    .ConsignmentClientID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DispatchOrder.Fields.CONSIGNMENTCLIENTID, True)
+                    .ConsignmentClientID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.CONSIGNMENTCLIENTID, True)
                 Else
                     If Not _cfg.IsInitialised Then
                         ' Without a dispatch order, the consignment client comes from the spawn
@@ -89,42 +89,42 @@ Namespace SalesOrderLine_DispatchApproval.Details
                 End If
                 'About to set the DispatchApprovedAssetCount value.
                 If .DispatchOrderID IsNot Nothing Then
-                    .DispatchApprovedAssetCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DispatchOrder.Fields.DISPATCHAPPROVEDASSETCOUNT, True)
+                    .DispatchApprovedAssetCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.DISPATCHAPPROVEDASSETCOUNT, True)
                 Else
                 End If
                 'About to set the IsComplete value.
                 If .DispatchOrderID IsNot Nothing Then
-                    .IsComplete = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DispatchOrder.Fields.ISCOMPLETE, True)
+                    .IsComplete = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.ISCOMPLETE, True)
                 Else
                 End If
                 'About to set the IsMixedRepatStockCage value.
                 If .DispatchOrderID IsNot Nothing Then
-                    .IsMixedRepatStockCage = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DispatchOrder.Fields.ISMIXEDREPATSTOCKCAGE, True)
+                    .IsMixedRepatStockCage = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.ISMIXEDREPATSTOCKCAGE, True)
                 Else
                 End If
                 'About to set the IsRepatriation value.
                 If .DispatchOrderID IsNot Nothing Then
-                    .IsRepatriation = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DispatchOrder.Fields.ISREPATRIATION, True)
+                    .IsRepatriation = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.ISREPATRIATION, True)
                 Else
                 End If
                 'About to set the IsSingle value.
                 If .DispatchOrderID IsNot Nothing Then
-                    .IsSingle = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DispatchOrder.Fields.ISSINGLE, True)
+                    .IsSingle = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.ISSINGLE, True)
                 Else
                 End If
                 'About to set the IsSpecifiedSerialNo value.
                 If .DispatchOrderID IsNot Nothing Then
-                    .IsSpecifiedSerialNo = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DispatchOrder.Fields.ISSPECIFIEDSERIALNO, True)
+                    .IsSpecifiedSerialNo = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.ISSPECIFIEDSERIALNO, True)
                 Else
                 End If
                 'About to set the OwnerClientID value.
                 If .DispatchOrderID IsNot Nothing Then
-                    .OwnerClientID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DispatchOrder.Fields.OWNERCLIENTID, True)
+                    .OwnerClientID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.OWNERCLIENTID, True)
                 Else
                 End If
                 'About to set the SubtitleText value.
                 If .DispatchOrderID IsNot Nothing Then
-                    .SubtitleText = SCREENDATA.CacheItem.GetSingleValue(Of String)(DispatchOrder.Fields.SUBTITLETEXT, True)
+                    .SubtitleText = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.SUBTITLETEXT, True)
                 Else
                 End If
                 'final tidyup so that FilterPanel filters data is in sync
@@ -382,7 +382,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
                 FILTER_PANEL_DATA.ManufacturerID_CACHEITEM = APSV.DataLayer.Manufacturer.Get()
                 If Not FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM)
 
-                .ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, Manufacturer.Fields.MANUFACTURERID, Manufacturer.Fields.MANUFACTURERNAME)
+                .ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERID, GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME)
                 'set defaults at load after refreshing
                 FILTER_PANEL_DATA.FailureCategoryID_CACHEITEM = APSV.DataLayer.FailureCategory_List.Get(Nothing, False, Nothing, Nothing)
                 If Not FILTER_PANEL_DATA.FailureCategoryID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.FailureCategoryID_CACHEITEM)

@@ -303,7 +303,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - Manufacturer - [ManufacturerID]"
         If fields.ManufacturerIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If ManufacturerID_CACHEITEM Is Nothing Then Return False
-            If Not Manufacturer.CacheExists(ManufacturerID_CACHEITEM.CacheItemID) Or ManufacturerID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.DAL.Silos.Manufacturer.CacheExists(ManufacturerID_CACHEITEM.CacheItemID) Or ManufacturerID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 ManufacturerID_CACHEITEM = Nothing
                 Return False
             End If

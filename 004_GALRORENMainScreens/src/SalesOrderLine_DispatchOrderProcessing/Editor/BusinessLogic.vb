@@ -43,7 +43,7 @@ Namespace SalesOrderLine_DispatchOrderProcessing.Editor
 			With _cfg
 				Try
 					If (e.KeyCode = CType(Keys.F7, Keys)) Then
-						.SelectNextControl(.Screen.ActiveControl)
+						.SelectNextControl(.Screen.ActiveControl, True)
 					ElseIf (e.KeyCode = CType(Keys.F8, Keys)) Then
 						' Shift+Enter...
 						.SelectNextControl(.Screen.ActiveControl, True)

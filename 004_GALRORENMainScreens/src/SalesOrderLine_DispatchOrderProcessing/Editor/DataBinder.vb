@@ -92,13 +92,13 @@ Public Class DataBinder
 
             ' An existing line takes its IDs and flags from the cached row; with no
             ' SalesOrderLineID these keep their earlier values.
-            If .SalesOrderLineID.HasValue Then .AssetID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(SalesOrderLine.Fields.ASSETID, True)
-            If .SalesOrderLineID.HasValue Then .DispatchOrderID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(SalesOrderLine.Fields.DISPATCHORDERID, True)
-            If .SalesOrderLineID.HasValue Then .HasCheckInPhoto = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(SalesOrderLine.Fields.HASCHECKINPHOTO, True)
-            If .SalesOrderLineID.HasValue Then .IsAssetDispatchOrderAvailableToProcess = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(SalesOrderLine.Fields.ISASSETDISPATCHORDERAVAILABLETOPROCESS, True)
-            If .SalesOrderLineID.HasValue Then .IsGasRegulator = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(SalesOrderLine.Fields.ISGASREGULATOR, True)
-            If .SalesOrderLineID.HasValue Then .StockCageStockLocationID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(SalesOrderLine.Fields.STOCKCAGESTOCKLOCATIONID, True)
-            If .SalesOrderLineID.HasValue Then .TrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(SalesOrderLine.Fields.TRAFFICLIGHTID, True)
+            If .SalesOrderLineID.HasValue Then .AssetID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ASSETID, True)
+            If .SalesOrderLineID.HasValue Then .DispatchOrderID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.DISPATCHORDERID, True)
+            If .SalesOrderLineID.HasValue Then .HasCheckInPhoto = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.HASCHECKINPHOTO, True)
+            If .SalesOrderLineID.HasValue Then .IsAssetDispatchOrderAvailableToProcess = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ISASSETDISPATCHORDERAVAILABLETOPROCESS, True)
+            If .SalesOrderLineID.HasValue Then .IsGasRegulator = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ISGASREGULATOR, True)
+            If .SalesOrderLineID.HasValue Then .StockCageStockLocationID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.STOCKCAGESTOCKLOCATIONID, True)
+            If .SalesOrderLineID.HasValue Then .TrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.TRAFFICLIGHTID, True)
             ' Together with the next line, IsDispatchLayer is False after the first refresh
             ' whether or not a line ID exists.
             If .SalesOrderLineID.HasValue AndAlso Not _cfg.IsInitialised Then .IsDispatchLayer = False
@@ -109,8 +109,8 @@ Public Class DataBinder
             If Not .SalesOrderLineID.HasValue AndAlso Not _cfg.IsInitialised Then .LocationName = _cfg.SpawnParameters.LocationName
             If Not .SalesOrderLineID.HasValue AndAlso Not _cfg.IsInitialised Then .ScreenDispatchOrderID = _cfg.SpawnParameters.ScreenDispatchOrderID
             If Not .SalesOrderLineID.HasValue AndAlso Not _cfg.IsInitialised Then .ScreenStockCageStockLocationID = _cfg.SpawnParameters.ScreenStockCageStockLocationID
-            If .SalesOrderLineID.HasValue Then .AssetModelNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.ASSETMODELNAME, True)
-            If .SalesOrderLineID.HasValue Then .AssetSerialNoTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.ASSETSERIALNO, True)
+            If .SalesOrderLineID.HasValue Then .AssetModelNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ASSETMODELNAME, True)
+            If .SalesOrderLineID.HasValue Then .AssetSerialNoTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ASSETSERIALNO, True)
             ' The field was cleared on the first refresh, so this only runs on a later refresh
             ' after a serial was entered. The validated handler is called directly with Nothing
             ' for its event args.
@@ -118,17 +118,17 @@ Public Class DataBinder
                 _cfg.CustomMethodResult = _cfg.CustomMethods.AssetSerialNoTextBox_Validated(.AssetSerialNoTextBox, Nothing)
                 If _cfg.CustomMethodResult.HasMessage Then RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage, False)
             End If
-            If .SalesOrderLineID.HasValue Then .AssetStatusNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.ASSETSTATUSNAME, True)
-            If .SalesOrderLineID.HasValue Then .AssetTypeNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.ASSETTYPENAME, True)
-            If .SalesOrderLineID.HasValue Then .ConsignmentClientNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.CONSIGNMENTCLIENTNAME, True)
-            If .SalesOrderLineID.HasValue Then .CriticalFailureCategoryNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.CRITICALFAILURECATEGORYNAME, True)
-            If .SalesOrderLineID.HasValue Then .DispatchOrderNoTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.DISPATCHORDERNOTEXT, True)
-            If .SalesOrderLineID.HasValue Then .ModelGroupNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.MODELGROUPNAME, True)
-            If .SalesOrderLineID.HasValue Then .OwnerClientNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.OWNERCLIENTNAME, True)
-            If .SalesOrderLineID.HasValue Then .ParentStockLocationFullNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.PARENTSTOCKLOCATIONFULLNAME, True)
-            If .SalesOrderLineID.HasValue Then .ReturnReasonNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.RETURNREASONNAME, True)
-            If .SalesOrderLineID.HasValue Then .ServiceContractFullNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.SERVICECONTRACTFULLNAME, True)
-            If .SalesOrderLineID.HasValue Then .StockLocationFullNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.STOCKLOCATIONFULLNAME, True)
+            If .SalesOrderLineID.HasValue Then .AssetStatusNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ASSETSTATUSNAME, True)
+            If .SalesOrderLineID.HasValue Then .AssetTypeNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ASSETTYPENAME, True)
+            If .SalesOrderLineID.HasValue Then .ConsignmentClientNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.CONSIGNMENTCLIENTNAME, True)
+            If .SalesOrderLineID.HasValue Then .CriticalFailureCategoryNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.CRITICALFAILURECATEGORYNAME, True)
+            If .SalesOrderLineID.HasValue Then .DispatchOrderNoTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.DISPATCHORDERNOTEXT, True)
+            If .SalesOrderLineID.HasValue Then .ModelGroupNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.MODELGROUPNAME, True)
+            If .SalesOrderLineID.HasValue Then .OwnerClientNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.OWNERCLIENTNAME, True)
+            If .SalesOrderLineID.HasValue Then .ParentStockLocationFullNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.PARENTSTOCKLOCATIONFULLNAME, True)
+            If .SalesOrderLineID.HasValue Then .ReturnReasonNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.RETURNREASONNAME, True)
+            If .SalesOrderLineID.HasValue Then .ServiceContractFullNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.SERVICECONTRACTFULLNAME, True)
+            If .SalesOrderLineID.HasValue Then .StockLocationFullNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.STOCKLOCATIONFULLNAME, True)
             ' Only a new line on its first refresh gets the current stock cage name, and it comes
             ' from the spawn parameters.
             If Not .SalesOrderLineID.HasValue AndAlso Not _cfg.IsInitialised Then .CurrentStockCageStockLocationNameTextBox.Value = _cfg.SpawnParameters.CurrentStockCageStockLocationName

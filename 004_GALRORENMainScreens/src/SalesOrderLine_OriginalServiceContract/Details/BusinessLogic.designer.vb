@@ -85,7 +85,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
                         End If
                         'Pbi 508: Keyboard shortcuts standardisation
                     ElseIf e.KeyCode = Keys.F4 Then
-                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                             _cfg.Fields.FilterPanelExpandButton.Highlight()
                         Else
                             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -211,7 +211,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
 
         Public Sub CollapseFilterButton_Click(sender As System.Object, e As System.EventArgs)
             App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
-            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
+            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
         End Sub
 
         Public Sub ExpandFilterButton_Click(sender As System.Object, e As System.EventArgs)

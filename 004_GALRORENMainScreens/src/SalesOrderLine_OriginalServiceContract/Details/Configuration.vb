@@ -238,7 +238,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
 
                 Select Case Fields.Tabs.SelectedTab
                     Case "Grid"
-                        If IsContentShowing Then _businessLogic.RefreshGrids_GridTab()
+                        If IsContentShowing Then _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
                         ' Exit Sub inside the Try still runs the Finally block, so an abort raised
                         ' by the grid refresh is still reported.
                         If IsAbortAndClose Then Exit Sub

@@ -50,13 +50,13 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
         ' AssetTypeID (Field referenced by ComboBox dependancy below)
         If .OriginalAssetTypeIDFilterComboBox.SelectedValue IsNot Nothing Then
           .AssetTypeID = APSV.DataLayer.AssetType.Get(.OriginalAssetTypeIDFilterComboBox.SelectedValue).
-                    GetSingleValue(Of Nullable(Of Integer))(AssetType.Fields.AssetTypeID)
+                    GetSingleValue(Of Nullable(Of Integer))(GALROREN.Common.DAL.Silos.AssetType.Fields.AssetTypeID)
         End If
 
         ' ConsignmentClientID (Field referenced by ComboBox dependancy below)
         If .ConsignmentClientIDFilterComboBox.SelectedValue IsNot Nothing Then
           .ConsignmentClientID = APSV.DataLayer.Client.Get(.ConsignmentClientIDFilterComboBox.SelectedValue).
-                    GetSingleValue(Of Nullable(Of Integer))(Client.Fields.ClientID)
+                    GetSingleValue(Of Nullable(Of Integer))(GALROREN.Common.DAL.Silos.Client.Fields.ClientID)
         End If
 
         If .AssetTypeID.HasValue And .ConsignmentClientID.HasValue Then
@@ -287,13 +287,13 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
         ' AssetTypeID
         If .OriginalAssetTypeIDFilterComboBox.SelectedValue IsNot Nothing Then
           .AssetTypeID = APSV.DataLayer.AssetType.Get(.OriginalAssetTypeIDFilterComboBox.SelectedValue).
-                  GetSingleValue(Of Nullable(Of Integer))(AssetType.Fields.AssetTypeID)
+                  GetSingleValue(Of Nullable(Of Integer))(GALROREN.Common.DAL.Silos.AssetType.Fields.AssetTypeID)
         End If
 
         ' ConsignmentClientID
         If .ConsignmentClientIDFilterComboBox.SelectedValue IsNot Nothing Then
           .ConsignmentClientID = APSV.DataLayer.Client.Get(.ConsignmentClientIDFilterComboBox.SelectedValue).
-        GetSingleValue(Of Nullable(Of Integer))(Client.Fields.ClientID)
+        GetSingleValue(Of Nullable(Of Integer))(GALROREN.Common.DAL.Silos.Client.Fields.ClientID)
         End If
 
       End With

@@ -157,7 +157,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
           If e.KeyCode = Keys.F4 Then
             ' A filter column width of 0 means the panel is collapsed, so F4 points the user at
             ' the control that reverses the current state.
-            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
               _cfg.Fields.FilterPanelExpandButton.Highlight()
             Else
               _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -278,7 +278,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
       App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
       ' Focus moves into the content panel after collapsing. This expects the panel to have at
       ' least one child control, because Controls(0) on an empty collection throws.
-      _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).Controls(0), Control), True)
+      _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), Control), True)
     End Sub
 
     Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)

@@ -196,7 +196,7 @@ Partial Public Class Configuration
             Me.SetContentPanelVisibility(Me.IsContentShowing)
 
             Select Case Me.Fields.Tabs.SelectedTab
-                Case FieldConstants.Tabs.SalesOrderLine_ProcessingSummary
+                Case TAB_SALESORDERLINE_PROCESSINGSUMMARY
                     ' The grid is queried only while the content is showing. An abort skips every
                     ' later step, and the Finally block still reports it.
                     If Me.IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderLine_ProcessingSummaryTab(Nothing, Nothing)

@@ -142,20 +142,20 @@ Namespace SalesOrderLine_ProcessingReport.Details
                     .DateToFilterDatePicker.Value = APSV.SysDate
                 End If
 
-                FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM = APSV.DataLayer.Client_SimpleList.Get(clientIDToExclude:=Nothing, loadBusinessUnits:=False, loadSiteUnits:=False, loadLocationUnits:=False, loadAddresses:=False, loadTradingTermsInfo:=True, loadCarrierInfo:=False, loadWorksOrderServiceLevelInfo:=False, loadSalesOrderServiceLevelInfo:=False, clientTypeID:=Nothing)
+                FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM = APSV.DataLayer.Client_SimpleList.Get(Nothing, False, False, False, False, False, False, False, False, Nothing)
                 If Not FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM, False, False)
                 .ConsignmentClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Client_SimpleList.Fields.CLIENTID, GALROREN.Common.DAL.Silos.Client_SimpleList.Fields.CLIENTNAME)
                 FILTER_PANEL_DATA.ServiceTypeID_CACHEITEM = APSV.DataLayer.ServiceType.Get(servicetypeID:=Nothing)
                 If Not FILTER_PANEL_DATA.ServiceTypeID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ServiceTypeID_CACHEITEM, False, False)
                 .ServiceTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ServiceTypeID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.ServiceType.Fields.SERVICETYPEID, GALROREN.Common.DAL.Silos.ServiceType.Fields.SERVICETYPENAME)
-                FILTER_PANEL_DATA.AssetTypeID_CACHEITEM = APSV.DataLayer.AssetType_SimpleList.Get(assettypeid:=Nothing, excludeNonEquipment:=Nothing)
+                FILTER_PANEL_DATA.AssetTypeID_CACHEITEM = APSV.DataLayer.AssetType_SimpleList.Get(assettypeid:=Nothing)
                 If Not FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM, False, False)
                 .AssetTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.AssetType_SimpleList.Fields.ASSETTYPEID, GALROREN.Common.DAL.Silos.AssetType_SimpleList.Fields.ASSETTYPENAME)
 
                 ' Service contracts are listed per client and service type, so both must be
                 ' chosen. Otherwise the selection is cleared and the box is locked.
                 If .ConsignmentClientIDFilterComboBox.SelectedValue IsNot Nothing And .ServiceTypeIDFilterComboBox.SelectedValue IsNot Nothing Then
-                    FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = APSV.DataLayer.ServiceContract_SimpleList.Get(servicecontractID:=Nothing, excludingServiceContractID:=Nothing, servicetypeID:=.ServiceTypeIDFilterComboBox.SelectedValue, clientID:=.ConsignmentClientIDFilterComboBox.SelectedValue, activeOnly:=False, inactiveOnly:=False, expiredOnly:=False, unexpiredOnly:=False)
+                    FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = APSV.DataLayer.ServiceContract_SimpleList.Get(servicetypeID:=.ServiceTypeIDFilterComboBox.SelectedValue, clientID:=.ConsignmentClientIDFilterComboBox.SelectedValue)
                     If Not FILTER_PANEL_DATA.ServiceContractID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ServiceContractID_CACHEITEM, False, False)
                     .ServiceContractIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ServiceContractID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.ServiceContract_SimpleList.Fields.SERVICECONTRACTID, GALROREN.Common.DAL.Silos.ServiceContract_SimpleList.Fields.SERVICECONTRACTNAME)
                     .ServiceContractIDFilterComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.EDIT
@@ -166,7 +166,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
                 ' Asset models are listed per asset type. Without one, the model is cleared and
                 ' locked.
                 If .AssetTypeIDFilterComboBox.SelectedValue IsNot Nothing Then
-                    FILTER_PANEL_DATA.AssetModelID_CACHEITEM = APSV.DataLayer.AssetModel_SimpleList.Get(assetmodelID:=Nothing, assettypeID:=.AssetTypeIDFilterComboBox.SelectedValue, excludeNonEquipment:=False)
+                    FILTER_PANEL_DATA.AssetModelID_CACHEITEM = APSV.DataLayer.AssetModel_SimpleList.Get(assetmodelID:=Nothing, assettypeID:=.AssetTypeIDFilterComboBox.SelectedValue)
                     If Not FILTER_PANEL_DATA.AssetModelID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.AssetModelID_CACHEITEM, False, False)
                     .AssetModelIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetModelID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.AssetModel_SimpleList.Fields.ASSETMODELID, GALROREN.Common.DAL.Silos.AssetModel_SimpleList.Fields.ASSETMODELNAME)
                     .AssetModelIDFilterComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.EDIT

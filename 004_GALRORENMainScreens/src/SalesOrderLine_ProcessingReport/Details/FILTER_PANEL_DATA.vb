@@ -23,27 +23,27 @@ Friend Module FILTER_PANEL_DATA
             ' A missing or stale entry is set to Nothing before returning. The first failure
             ' returns at once, so entries further down are not checked or cleared until a later
             ' call.
-            If Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) = False Or ConsignmentClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then ConsignmentClientID_CACHEITEM = Nothing : Return False
+            If APSV.DataLayer.Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) = False Or ConsignmentClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then ConsignmentClientID_CACHEITEM = Nothing : Return False
         End If
 
         If fields.ServiceTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = PermissionType.IsVisible Then
             If ServiceTypeID_CACHEITEM Is Nothing Then Return False
-            If ServiceType.CacheExists(ServiceTypeID_CACHEITEM.CacheItemID) = False Or ServiceTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then ServiceTypeID_CACHEITEM = Nothing : Return False
+            If APSV.DataLayer.ServiceType.CacheExists(ServiceTypeID_CACHEITEM.CacheItemID) = False Or ServiceTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then ServiceTypeID_CACHEITEM = Nothing : Return False
         End If
 
         If fields.ServiceContractIDFilterComboBox.ControlPermissions.CurrentPermissionType = PermissionType.IsVisible Then
             If ServiceContractID_CACHEITEM Is Nothing Then Return False
-            If ServiceContract_SimpleList.CacheExists(ServiceContractID_CACHEITEM.CacheItemID) = False Or ServiceContractID_CACHEITEM.ExpiryDateTime <= Date.Now Then ServiceContractID_CACHEITEM = Nothing : Return False
+            If APSV.DataLayer.ServiceContract_SimpleList.CacheExists(ServiceContractID_CACHEITEM.CacheItemID) = False Or ServiceContractID_CACHEITEM.ExpiryDateTime <= Date.Now Then ServiceContractID_CACHEITEM = Nothing : Return False
         End If
 
         If fields.AssetTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = PermissionType.IsVisible Then
             If AssetTypeID_CACHEITEM Is Nothing Then Return False
-            If AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) = False Or AssetTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then AssetTypeID_CACHEITEM = Nothing : Return False
+            If APSV.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) = False Or AssetTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then AssetTypeID_CACHEITEM = Nothing : Return False
         End If
 
         If fields.AssetModelIDFilterComboBox.ControlPermissions.CurrentPermissionType = PermissionType.IsVisible Then
             If AssetModelID_CACHEITEM Is Nothing Then Return False
-            If AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID) = False Or AssetModelID_CACHEITEM.ExpiryDateTime <= Date.Now Then AssetModelID_CACHEITEM = Nothing : Return False
+            If APSV.DataLayer.AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID) = False Or AssetModelID_CACHEITEM.ExpiryDateTime <= Date.Now Then AssetModelID_CACHEITEM = Nothing : Return False
         End If
 
         Return True

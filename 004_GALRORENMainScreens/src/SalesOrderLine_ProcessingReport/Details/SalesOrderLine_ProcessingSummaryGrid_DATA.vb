@@ -20,7 +20,7 @@ Friend Module SalesOrderLine_ProcessingSummaryGrid_DATA
         If CacheItem Is Nothing Then Return False
         ' A stale item is cleared, so later calls fail at the Nothing check until a new CacheItem
         ' is assigned.
-        If SalesOrderLine_ProcessingSummaryList.CacheExists(CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then CacheItem = Nothing : Return False
+        If APSV.DataLayer.SalesOrderLine_ProcessingSummaryList.CacheExists(CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then CacheItem = Nothing : Return False
 
         Return True
 

@@ -119,7 +119,7 @@ Namespace SalesOrderLine_RepatAssetDecisionInProgress.Details
           If e.KeyCode = Keys.F7 Then
 
             ' F7 and F8 step focus forward and backward from the active control.
-            _cfg.SelectNextControl(_cfg.Screen.ActiveControl)
+            _cfg.SelectNextControl(_cfg.Screen.ActiveControl, True)
 
           ElseIf e.KeyCode = Keys.F8 Then
 

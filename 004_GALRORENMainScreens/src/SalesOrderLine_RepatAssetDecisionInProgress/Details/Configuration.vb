@@ -245,7 +245,7 @@ Public Class Configuration
             Select Case Fields.Tabs.SelectedTab
                 Case "Main"
                     If IsContentShowing Then
-                        _businessLogic.RefreshGrids_MainTab()
+                        _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
                     End If
                     ' Jumping to ExitPoint skips the rest of the refresh but still resumes
                     ' drawing.
@@ -283,7 +283,7 @@ ExitPoint:
             ' permissions before the critical error is raised.
             If IsAbortAndClose AndAlso IsNotValidation Then
                 _dataBinder.IsDirty = False
-                _businessLogic.Main_RefreshControlPermissions()
+                _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                 My.Forms.MainForm.ScreenCriticalError(Me)
             End If
         End Try

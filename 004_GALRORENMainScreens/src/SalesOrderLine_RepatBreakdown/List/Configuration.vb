@@ -49,7 +49,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
 
         Friend ReadOnly Property Screen
             Get
-                Return Me.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL)
+                Return Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
             End Get
         End Property
 
@@ -295,7 +295,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
         End Sub
 
         Friend Sub SelectFirstFilter()
-            Dim panel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = ScreenWindow.ScreenPanel.FindPanelById(View.EXPANDED_FILTER_PANEL)
+            Dim panel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL)
             ' Starts from the collapse button so focus lands on the first tab-stop filter after
             ' it.
             panel.SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
@@ -307,7 +307,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
         ''' </summary>
         Friend Sub SetContentPanelVisibility(isVisible As Boolean)
             With Me.Fields
-                Dim layoutPanel As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(View.CONTENT_PANEL)
+                Dim layoutPanel As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
                 If layoutPanel IsNot Nothing Then
 
                     layoutPanel.Visible = isVisible

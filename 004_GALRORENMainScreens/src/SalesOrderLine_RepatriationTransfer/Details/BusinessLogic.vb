@@ -156,7 +156,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
           If (e.KeyCode = Keys.F4) Then
             ' A filter-panel column width of 0 is read as collapsed, so F4 highlights Expand;
             ' otherwise it highlights Collapse.
-            If (App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0) Then
+            If (App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0) Then
               _cfg.Fields.FilterPanelExpandButton.Highlight()
             Else
               _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -467,7 +467,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
       App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
       ' After collapsing, focus moves into the first control of the content panel. Expanding moves
       ' it to the first filter.
-      _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing).Controls(0), True)
+      _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), True)
 
     End Sub
 

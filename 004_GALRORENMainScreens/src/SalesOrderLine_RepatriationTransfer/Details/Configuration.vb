@@ -29,7 +29,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
         Friend ReadOnly Property Screen
             Get
-                Return ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL)
+                Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
             End Get
         End Property
 
@@ -229,7 +229,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
                 Select Case Fields.Tabs.SelectedTab
                     Case Fields.MainTab.TabText
                         If IsContentShowing Then
-                            _businessLogic.RefreshGrids_MainTab()
+                            _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
 
                             ' If the grid refresh flagged an abort, the rest of the refresh is
                             ' skipped. The Finally block still runs and reports the error.
@@ -239,12 +239,12 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
                         End If
 
-                        _businessLogic.Main_RefreshControlPermissions()
+                        _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                 End Select
 
                 Fields.HeaderPanelSubTitleLabel.Caption = _dataBinder.GetScreenSubTitle
-                ScreenWindow.ScreenPanel.FindPanelById(View.FILTER_PANEL).ResetScrollbars()
+                ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
                 _businessLogic.RefreshState()
                 SelectInitialControl()
 
@@ -274,7 +274,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
                 ' Refresh does not rebuild from half-loaded data.
                 If IsAbortAndClose AndAlso IsNotValidation Then
                     _dataBinder.IsDirty = False
-                    _businessLogic.Main_RefreshControlPermissions()
+                    _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                     MainForm.ScreenCriticalError(Me)
 
                 End If
@@ -339,7 +339,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
         Friend Sub SelectFirstFilter()
             ' Starts from the collapse button, so the first filter must follow that button in tab
             ' order inside the expanded filter panel.
-            ScreenWindow.ScreenPanel.FindPanelById(View.EXPANDED_FILTER_PANEL).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+            ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
         End Sub
 
         ''' <summary>
@@ -348,7 +348,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
         ''' </summary>
         Friend Sub SetContentPanelVisibility(isVisible As Boolean)
             With Fields
-                Dim panel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(View.CONTENT_PANEL)
+                Dim panel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
                 If panel IsNot Nothing Then
 
                     panel.Visible = isVisible

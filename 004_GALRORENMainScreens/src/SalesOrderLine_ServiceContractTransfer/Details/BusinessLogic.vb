@@ -89,7 +89,7 @@ Public Class BusinessLogic
         ElseIf e.KeyCode = Keys.F4 Then
           ' A filter column width of 0 means the panel is collapsed, so F4 highlights Expand;
           ' otherwise it highlights Collapse.
-          If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+          If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
             _cfg.Fields.FilterPanelExpandButton.Highlight()
           Else
             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -335,7 +335,7 @@ Public Class BusinessLogic
     App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
     ' After collapsing, focus moves to the first control of the content panel, so it does not stay
     ' on a hidden filter.
-    _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing), Control).Controls(0), True)
+    _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), Control).Controls(0), True)
   End Sub
 
   Public Sub ExpandFilterButton_Click(sender As Object, e As EventArgs)

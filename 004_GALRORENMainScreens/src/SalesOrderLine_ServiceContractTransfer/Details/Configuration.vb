@@ -202,7 +202,7 @@ Public Class Configuration
             Select Case Fields.Tabs.SelectedTab
                 Case "Main"
                     If Me.IsContentShowing Then
-                        _businessLogic.RefreshGrids_MainTab()
+                        _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
                     End If
 
                     'THIS IS ONLY IF ERROR OCCURRED WHILE CREATING GRIDS

@@ -249,7 +249,7 @@ Namespace SalesOrderLine_UndoDispatchApproval.Details
 
         Select Case Fields.Tabs.SelectedTab
           Case "SalesOrderLine_UndoDispatchApproval"
-            If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderLine_UndoDispatchApprovalTab()
+            If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderLine_UndoDispatchApprovalTab(Nothing, Nothing)
             ' Stops after a failed grid refresh. The Finally block below still reports the error.
             If IsAbortAndClose Then Exit Sub
             _businessLogic.SalesOrderLine_UndoDispatchApproval_RefreshControlPermissions(UserInteractionType.Refresh)

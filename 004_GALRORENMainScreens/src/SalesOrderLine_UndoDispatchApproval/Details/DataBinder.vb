@@ -85,37 +85,37 @@ Public Class DataBinder
       If .DispatchOrderID IsNot Nothing Then
         ' SCREENDATA.CacheItem is only set when DispatchOrderID has a value, so each read below is
         ' guarded by the same check.
-        .ConsignmentClientID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DispatchOrder.Fields.ConsignmentClientID)
+        .ConsignmentClientID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.ConsignmentClientID)
       End If
 
       ' From "DispatchOrderDETAIL_GETDATA" LUP
       If .DispatchOrderID IsNot Nothing Then
-        .HasNoUndoDispatchApprovalImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DispatchOrder.Fields.HasNoUndoDispatchApprovalImport)
+        .HasNoUndoDispatchApprovalImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.HasNoUndoDispatchApprovalImport)
       End If
 
       ' From "DispatchOrderDETAIL_GETDATA" LUP
       If .DispatchOrderID IsNot Nothing Then
-        .HasUndoDispatchApprovalImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DispatchOrder.Fields.HasUndoDispatchApprovalImport)
+        .HasUndoDispatchApprovalImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.HasUndoDispatchApprovalImport)
       End If
 
       ' From "DispatchOrderDETAIL_GETDATA" LUP
       If .DispatchOrderID IsNot Nothing Then
-        .IsComplete = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DispatchOrder.Fields.IsComplete)
+        .IsComplete = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.IsComplete)
       End If
 
       ' From "DispatchOrderDETAIL_GETDATA" LUP
       If .DispatchOrderID IsNot Nothing Then
-        .IsMixedRepatStockCage = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DispatchOrder.Fields.IsMixedRepatStockCage)
+        .IsMixedRepatStockCage = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.IsMixedRepatStockCage)
       End If
 
       ' From "DispatchOrderDETAIL_GETDATA" LUP
       If .DispatchOrderID IsNot Nothing Then
-        .IsSingle = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(DispatchOrder.Fields.IsSingle)
+        .IsSingle = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.IsSingle)
       End If
 
       ' From "DispatchOrderDETAIL_GETDATA" LUP
       If .DispatchOrderID IsNot Nothing Then
-        .SubtitleText = SCREENDATA.CacheItem.GetSingleValue(Of String)(DispatchOrder.Fields.SubtitleText)
+        .SubtitleText = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.DispatchOrder.Fields.SubtitleText)
       End If
 
       WFSV.IsSuppressEvents = False
@@ -345,7 +345,7 @@ Public Class DataBinder
       If Not FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Success = True Then
         Throw New ScreenDataException(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM)
       End If
-      .ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, Manufacturer.Fields.ManufacturerID, Manufacturer.Fields.ManufacturerName)
+      .ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Manufacturer.Fields.ManufacturerID, GALROREN.Common.DAL.Silos.Manufacturer.Fields.ManufacturerName)
 
       ' From the "CriticalFailureCategoryID" LUP
       FILTER_PANEL_DATA.CriticalFailureCategoryID_CACHEITEM = APSV.DataLayer.FailureCategory_List.Get()

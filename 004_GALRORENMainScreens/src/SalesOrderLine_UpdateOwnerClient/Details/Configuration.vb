@@ -247,7 +247,7 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
 						' Refresh grid here only if content panel is shown, otherwise refresh will happen
 						' when content panel shows and refresh is called again
 						If IsContentShowing Then
-							_businessLogic.RefreshGrids_MainTab()
+							_businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
 						End If
 
 						' Permissions are not refreshed after an abort during the grid refresh.
@@ -256,7 +256,7 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
 							Exit Sub
 						End If
 
-						_businessLogic.Main_RefreshControlPermissions()
+						_businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
 				End Select
 
@@ -293,7 +293,7 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
 				If IsAbortAndClose AndAlso IsNotValidation Then
 
 					DataBinder.IsDirty = False
-					BusinessLogic.Main_RefreshControlPermissions()
+					BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
 					' We must always display a CRITICAL error message
 					MainForm.ScreenCriticalError(Me)

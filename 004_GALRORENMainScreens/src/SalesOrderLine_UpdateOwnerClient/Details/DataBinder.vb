@@ -156,9 +156,9 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
           .Grid.ControlPermissions.ApplyPermissionType()
 
         Catch ex As ScreenDataException
-          _Cfg.SetAbortAndClose(ex, ErrorMessage:=ex.Message, ParameterText:=ex.ParameterText, UserErrorMessage:=ex.UserErrorMessage, CallingRoutine:="Refresh_Grid")
+          _Cfg.SetAbortAndClose(ex, message:=ex.Message, ParameterText:=ex.ParameterText, UserErrorMessage:=ex.UserErrorMessage, NAME_OF_METHOD:="Refresh_Grid")
         Catch ex As Exception
-          _Cfg.SetAbortAndClose(ex, CallingRoutine:="Refresh_Grid")
+          _Cfg.SetAbortAndClose(ex, NAME_OF_METHOD:="Refresh_Grid")
         Finally
           ' This runs on every exit. The critical-error path is taken only when the abort flag was
           ' set.

@@ -269,11 +269,11 @@ Public Class Configuration
 
       Select Case Fields.Tabs.SelectedTab
         Case "Main"
-          _businessLogic.Main_RefreshControlPermissions()
+          _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
         Case "SalesOrder"
           If IsContentShowing Then
-            _businessLogic.RefreshGrids_SalesOrderTab()
+            _businessLogic.RefreshGrids_SalesOrderTab(Nothing, Nothing)
           End If
           ' An abort raised while loading the grids ends the refresh here, and Finally still
           ' reports it.
@@ -308,7 +308,7 @@ Public Class Configuration
       ' reapplied before the screen is reported as failed.
       If IsAbortAndClose AndAlso IsNotValidation Then
         _dataBinder.IsDirty = False
-        BusinessLogic.Main_RefreshControlPermissions()
+        BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
         MainForm.ScreenCriticalError(Me)
       End If
     End Try

@@ -102,10 +102,10 @@ Namespace SalesOrderTransferLineImport.Details
 
                 ' CacheItem is set only when SalesOrderID is present, so each read is guarded by
                 ' the same check.
-                If .SalesOrderID IsNot Nothing Then .HasInvalidTransferImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(SalesOrder.Fields.HasInvalidTransferImport, True)
-                If .SalesOrderID IsNot Nothing Then .HasNoSalesOrderTransferLineImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(SalesOrder.Fields.HasNoSalesOrderTransferLineImport, True)
-                If .SalesOrderID IsNot Nothing Then .HasValidTransferImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(SalesOrder.Fields.HasValidTransferImport, True)
-                If .SalesOrderID IsNot Nothing Then .SalesOrderFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrder.Fields.SalesOrderFullName, True)
+                If .SalesOrderID IsNot Nothing Then .HasInvalidTransferImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.SalesOrder.Fields.HasInvalidTransferImport, True)
+                If .SalesOrderID IsNot Nothing Then .HasNoSalesOrderTransferLineImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.SalesOrder.Fields.HasNoSalesOrderTransferLineImport, True)
+                If .SalesOrderID IsNot Nothing Then .HasValidTransferImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.SalesOrder.Fields.HasValidTransferImport, True)
+                If .SalesOrderID IsNot Nothing Then .SalesOrderFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrder.Fields.SalesOrderFullName, True)
                 WFSV.IsSuppressEvents = False
 
                 IsDirty = False

@@ -289,7 +289,7 @@ Namespace ServiceContract.Details
 				' closing, so the discarded record is not treated as pending changes.
 				If Not .ServiceContractID.HasValue Then
 					_cfg.DataBinder.IsDirty = False
-					Me.Main_RefreshControlPermissions()
+					Me.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 					MainForm.CloseScreen(_cfg)
 				Else
 					' For an existing contract, counts are reset and the screen reloads instead of

@@ -407,13 +407,13 @@ Namespace ServiceContract.Details
                 ' Only the selected tab's grids and permissions are refreshed on each call.
                 Select Case Fields.Tabs.SelectedTab
                     Case "Main"
-                        _businessLogic.Main_RefreshControlPermissions()
+                        _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                     Case "ServiceContract_CheckIn"
                         _businessLogic.ServiceContract_CheckIn_RefreshControlPermissions()
 
                     Case "ServiceContractModel"
-                        If IsContentShowing Then _businessLogic.RefreshGrids_ServiceContractModelTab()
+                        If IsContentShowing Then _businessLogic.RefreshGrids_ServiceContractModelTab(Nothing, Nothing)
 
                         ' The abort check stops Refresh before permissions and the rest of this
                         ' method. The Finally block still reports the error.
@@ -428,7 +428,7 @@ Namespace ServiceContract.Details
                         If ModelGroupTab_IsInitialised = False OrElse TAB_MODELGROUP_FILTER_DATA.IsValid(Fields) = False Then _dataBinder.RefreshTabFilters_ModelGroupTab()
                         IsScreenTabFilterRefreshInProgress = False
 
-                        If IsContentShowing Then _businessLogic.RefreshGrids_ModelGroupTab()
+                        If IsContentShowing Then _businessLogic.RefreshGrids_ModelGroupTab(Nothing, Nothing)
 
                         If IsAbortAndClose Then Exit Sub
 
@@ -442,7 +442,7 @@ Namespace ServiceContract.Details
                         If ModelGroupItemTab_IsInitialised = False OrElse TAB_MODELGROUPITEM_FILTER_DATA.IsValid(Fields) = False Then _dataBinder.RefreshTabFilters_ModelGroupItemTab()
                         IsScreenTabFilterRefreshInProgress = False
 
-                        If IsContentShowing Then _businessLogic.RefreshGrids_ModelGroupItemTab()
+                        If IsContentShowing Then _businessLogic.RefreshGrids_ModelGroupItemTab(Nothing, Nothing)
 
                         If IsAbortAndClose Then Exit Sub
 
@@ -469,7 +469,7 @@ Namespace ServiceContract.Details
 
                         IsScreenTabFilterRefreshInProgress = False
 
-                        If IsContentShowing Then _businessLogic.RefreshGrids_ServiceItemTab()
+                        If IsContentShowing Then _businessLogic.RefreshGrids_ServiceItemTab(Nothing, Nothing)
 
                         If IsAbortAndClose Then Exit Sub
 
@@ -481,14 +481,14 @@ Namespace ServiceContract.Details
                         If ServiceContractItemTab_IsInitialised = False OrElse TAB_SERVICECONTRACTITEM_FILTER_DATA.IsValid(Fields) = False Then _dataBinder.RefreshTabFilters_ServiceContractItemTab()
                         IsScreenTabFilterRefreshInProgress = False
 
-                        If IsContentShowing Then _businessLogic.RefreshGrids_ServiceContractItemTab()
+                        If IsContentShowing Then _businessLogic.RefreshGrids_ServiceContractItemTab(Nothing, Nothing)
 
                         If IsAbortAndClose Then Exit Sub
 
                         ServiceContractItemTab_IsInitialised = True
 
                     Case "ServiceContractFile"
-                        If IsContentShowing Then _businessLogic.RefreshGrids_ServiceContractFileTab()
+                        If IsContentShowing Then _businessLogic.RefreshGrids_ServiceContractFileTab(Nothing, Nothing)
 
                         If IsAbortAndClose Then Exit Sub
 
@@ -526,7 +526,7 @@ Namespace ServiceContract.Details
                 If IsAbortAndClose AndAlso IsNotValidation Then
                     DataBinder.IsDirty = False
 
-                    BusinessLogic.Main_RefreshControlPermissions()
+                    BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                     My.Forms.MainForm.ScreenCriticalError(Me)
 

@@ -128,7 +128,7 @@ Public Class BusinessLogic
                 ElseIf e.KeyCode = Keys.F4 Then
                     ' A width of 0 means the expanded filter panel is collapsed, so the expand
                     ' button is highlighted.
-                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                         _cfg.Fields.FilterPanelExpandButton.Highlight()
                     Else
                         _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -347,7 +347,7 @@ Public Class BusinessLogic
     Sub CollapseFilterButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
         ' After collapsing, focus moves to the first control in the content panel.
-        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing), Windows.Forms.TableLayoutPanel).Controls(0), True)
+        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), Windows.Forms.TableLayoutPanel).Controls(0), True)
     End Sub
 
     Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)

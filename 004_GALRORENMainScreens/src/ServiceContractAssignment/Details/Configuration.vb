@@ -184,7 +184,7 @@ Namespace ServiceContractAssignment.Details
         'Refresh the SelectedTab only
         Select Case Fields.Tabs.SelectedTab
           Case "Main"
-            If IsContentShowing Then _businessLogic.RefreshGrids_MainTab()
+            If IsContentShowing Then _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
             ' An abort raised while loading the grid skips the permission refresh here. Finally
             ' then reports it.
             If IsAbortAndClose Then Exit Sub

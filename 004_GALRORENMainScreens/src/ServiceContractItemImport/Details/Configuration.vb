@@ -204,7 +204,7 @@ Public Class Configuration
       Select Case Fields.Tabs.SelectedTab
         Case "ServiceContractItem_ValidImport"
           If Me.IsContentShowing Then
-            _businessLogic.RefreshGrids_ServiceContractItem_ValidImportTab()
+            _businessLogic.RefreshGrids_ServiceContractItem_ValidImportTab(Nothing, Nothing)
           End If
           If Me.IsAbortAndClose Then
             Exit Select
@@ -212,7 +212,7 @@ Public Class Configuration
 
         Case "ServiceContractItem_InvalidImport"
           If Me.IsContentShowing Then
-            _businessLogic.RefreshGrids_ServiceContractItem_InvalidImportTab()
+            _businessLogic.RefreshGrids_ServiceContractItem_InvalidImportTab(Nothing, Nothing)
           End If
           If Me.IsAbortAndClose Then
             Exit Select

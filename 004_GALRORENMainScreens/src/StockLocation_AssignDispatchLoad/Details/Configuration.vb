@@ -253,12 +253,12 @@ Public Class Configuration
 
                     ' The grid is loaded only while the content is visible, so hidden content
                     ' triggers no data fetch.
-                    If Me.IsContentShowing Then Me._businessLogic.RefreshGrids_MainTab()
+                    If Me.IsContentShowing Then Me._businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
 
                     ' A failed grid load sets the abort flag; stopping here skips the remaining UI
                     ' work, and the Finally below still handles the abort.
                     If Me.IsAbortAndClose Then Exit Sub
-                    Me._businessLogic.Main_RefreshControlPermissions()
+                    Me._businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             End Select
 
@@ -290,7 +290,7 @@ Public Class Configuration
             ' reapplied before the critical error is reported.
             If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
                 Me.DataBinder.IsDirty = False
-                Me.BusinessLogic.Main_RefreshControlPermissions()
+                Me.BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                 MainForm.ScreenCriticalError(Me)
             End If
         End Try

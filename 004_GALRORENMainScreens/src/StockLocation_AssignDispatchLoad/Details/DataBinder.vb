@@ -57,7 +57,7 @@ Namespace StockLocation_AssignDispatchLoad.Details
 
         If .DispatchLoadID.HasValue Then
           ' CacheItem is Nothing when there is no load ID, so it is read only when one is set.
-          .DispatchLoadNoText = SCREENDATA.CacheItem.GetSingleValue(Of String)(DispatchLoad.Fields.DISPATCHLOADNOTEXT, True)
+          .DispatchLoadNoText = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.DispatchLoad.Fields.DISPATCHLOADNOTEXT, True)
         End If
 
         WFSV.IsSuppressEvents = False

@@ -283,7 +283,7 @@ Namespace StockLocation_DispatchPallet.Details
           Case "Main"
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_MainTab()
+              _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
             End If
 
             ' A grid refresh can set IsAbortAndClose without throwing. Leaving here still runs the
@@ -307,7 +307,7 @@ Namespace StockLocation_DispatchPallet.Details
             IsScreenTabFilterRefreshInProgress = False
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_AssetTab()
+              _businessLogic.RefreshGrids_AssetTab(Nothing, Nothing)
             End If
 
             If IsAbortAndClose Then
@@ -319,7 +319,7 @@ Namespace StockLocation_DispatchPallet.Details
           Case "Movement_DispatchPallet"
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_Movement_DispatchPalletTab()
+              _businessLogic.RefreshGrids_Movement_DispatchPalletTab(Nothing, Nothing)
             End If
             If IsAbortAndClose Then
               Exit Sub
@@ -328,7 +328,7 @@ Namespace StockLocation_DispatchPallet.Details
           Case "StockLocationMovement_DispatchPallet"
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_StockLocationMovement_DispatchPalletTab()
+              _businessLogic.RefreshGrids_StockLocationMovement_DispatchPalletTab(Nothing, Nothing)
             End If
 
             If IsAbortAndClose Then

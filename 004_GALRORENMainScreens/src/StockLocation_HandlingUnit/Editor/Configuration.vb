@@ -219,7 +219,7 @@ Namespace StockLocation_HandlingUnit.Editor
         IsContentShowing = True
 
         ' refresh control states
-        _businessLogic.Main_RefreshControlPermissions()
+        _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
         _businessLogic.RefreshState()
 
         ' select first control

@@ -490,7 +490,7 @@ Namespace StockLocation_StockCage.Editor
                     ' IsGasRegulator must be set before RefreshState below, which locks the layer
                     ' count for gas regulator types. With no asset type it is False.
                     If .AssetTypeIDComboBox.SelectedValue.HasValue Then
-                        .IsGasRegulator = CType(APSV.DataLayer.AssetType.Get(.AssetTypeIDComboBox.SelectedValue), DAL.Framework.CacheItem).GetSingleValue(Of Boolean)(AssetType.Fields.ISGASREGULATOR)
+                        .IsGasRegulator = CType(APSV.DataLayer.AssetType.Get(.AssetTypeIDComboBox.SelectedValue), DAL.Framework.CacheItem).GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetType.Fields.ISGASREGULATOR)
                     Else
                         .IsGasRegulator = False
                     End If

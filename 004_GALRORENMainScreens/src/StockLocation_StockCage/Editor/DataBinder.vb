@@ -333,7 +333,7 @@ Namespace StockLocation_StockCage.Editor
         End If
         ' This is only refreshed for an unsaved cage, and it follows the asset type chosen above.
         If .StockLocationID Is Nothing AndAlso .AssetTypeIDComboBox.SelectedValue IsNot Nothing Then
-          .IsGasRegulator = APSV.DataLayer.AssetType.Get(.AssetTypeIDComboBox.SelectedValue).GetSingleValue(Of Boolean)(AssetType.Fields.ISGASREGULATOR, True)
+          .IsGasRegulator = APSV.DataLayer.AssetType.Get(.AssetTypeIDComboBox.SelectedValue).GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.AssetType.Fields.ISGASREGULATOR, True)
         End If
 
         ' The model list depends on the asset type, so the asset type must be set before this

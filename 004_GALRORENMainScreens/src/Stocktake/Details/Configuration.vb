@@ -406,12 +406,12 @@ Namespace Stocktake.Details
 
           Case "Main"
 
-            _businessLogic.Main_RefreshControlPermissions()
+            _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
           Case TABS.StocktakeAssetAudit
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_StocktakeAssetAuditTab()
+              _businessLogic.RefreshGrids_StocktakeAssetAuditTab(Nothing, Nothing)
             End If
 
             If IsAbortAndClose Then
@@ -421,7 +421,7 @@ Namespace Stocktake.Details
           Case TABS.StocktakeStockLocation
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_StocktakeStockLocationTab()
+              _businessLogic.RefreshGrids_StocktakeStockLocationTab(Nothing, Nothing)
             End If
 
             If IsAbortAndClose Then
@@ -436,7 +436,7 @@ Namespace Stocktake.Details
           Case TABS.StocktakeStockLocation_StockCage
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_StocktakeStockLocation_StockCageTab()
+              _businessLogic.RefreshGrids_StocktakeStockLocation_StockCageTab(Nothing, Nothing)
             End If
 
             If IsAbortAndClose Then
@@ -451,7 +451,7 @@ Namespace Stocktake.Details
           Case TABS.StocktakeStockLocation_DispatchPallet
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_StocktakeStockLocation_DispatchPalletTab()
+              _businessLogic.RefreshGrids_StocktakeStockLocation_DispatchPalletTab(Nothing, Nothing)
             End If
 
             If IsAbortAndClose Then
@@ -477,7 +477,7 @@ Namespace Stocktake.Details
             IsScreenTabFilterRefreshInProgress = False
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_StocktakeItemTab()
+              _businessLogic.RefreshGrids_StocktakeItemTab(Nothing, Nothing)
             End If
 
             If IsAbortAndClose Then
@@ -503,7 +503,7 @@ Namespace Stocktake.Details
             IsScreenTabFilterRefreshInProgress = False
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_StocktakeAssetTab()
+              _businessLogic.RefreshGrids_StocktakeAssetTab(Nothing, Nothing)
             End If
 
             If IsAbortAndClose Then
@@ -529,7 +529,7 @@ Namespace Stocktake.Details
             IsScreenTabFilterRefreshInProgress = False
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_MovementTab()
+              _businessLogic.RefreshGrids_MovementTab(Nothing, Nothing)
             End If
 
             If IsAbortAndClose Then
@@ -555,7 +555,7 @@ Namespace Stocktake.Details
             IsScreenTabFilterRefreshInProgress = False
 
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_StockLocationMovementTab()
+              _businessLogic.RefreshGrids_StockLocationMovementTab(Nothing, Nothing)
             End If
 
             If IsAbortAndClose Then
@@ -591,7 +591,7 @@ Namespace Stocktake.Details
         If IsAbortAndClose = True AndAlso
            IsNotValidation = True Then
           Me.DataBinder.IsDirty = False
-          Me.BusinessLogic.Main_RefreshControlPermissions()
+          Me.BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
           My.Forms.MainForm.ScreenCriticalError(Me)
         End If
       End Try

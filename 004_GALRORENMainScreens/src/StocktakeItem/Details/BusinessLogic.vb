@@ -145,7 +145,7 @@ Namespace StocktakeItem.Details
 
             ' F4 highlights Expand when the expanded filter panel's column has zero width, and
             ' Collapse otherwise.
-            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
               _cfg.Fields.FilterPanelExpandButton.Highlight()
             Else
               _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -432,7 +432,7 @@ Namespace StocktakeItem.Details
       App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
       ' After the panel collapses, focus moves to the next control after the first control in the
       ' content panel.
-      _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
+      _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
 
     End Sub
 

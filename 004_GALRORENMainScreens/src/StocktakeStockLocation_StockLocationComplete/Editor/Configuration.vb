@@ -216,7 +216,7 @@ Public Class Configuration
 
 
       'Force Control Permissions to be checked 
-      _businessLogic.Main_RefreshControlPermissions()
+      _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
       'transfer values from the DataBinder to the Screen
       Fields.HeaderPanelSubTitleLabel.Caption = DataBinder.GetScreenSubTitle

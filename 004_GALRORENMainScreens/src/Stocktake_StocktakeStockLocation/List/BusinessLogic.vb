@@ -149,7 +149,7 @@ Public Class BusinessLogic
 
                     ' A zero-width expanded filter column means the panel is collapsed, so F4
                     ' highlights Expand; otherwise it highlights Collapse.
-                    If (App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0) Then
+                    If (App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0) Then
 
                         _cfg.Fields.FilterPanelExpandButton.Highlight()
                     Else
@@ -528,7 +528,7 @@ Public Class BusinessLogic
 
         ' After collapsing, focus moves to the first control of the content panel so that keyboard
         ' input does not go to a hidden filter.
-        Dim filterParentPanel As TableLayoutPanel = _cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL)
+        Dim filterParentPanel As TableLayoutPanel = _cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 
         _cfg.SelectNextControl(filterParentPanel.Controls(0), True)
 

@@ -234,7 +234,7 @@ Public Class Configuration
 
                     ' Grid data is reloaded only while content is showing, but grid permissions
                     ' are refreshed either way.
-                    If IsContentShowing Then _businessLogic.RefreshGrids_GridTab()
+                    If IsContentShowing Then _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
                     ' Exit Sub inside the Try still runs the Finally block, which performs the
                     ' critical-error handling.
                     If Me.IsAbortAndClose Then Exit Sub

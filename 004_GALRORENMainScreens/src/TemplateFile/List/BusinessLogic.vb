@@ -16,7 +16,7 @@ Public Class BusinessLogic
 	''' Opens the editor with empty spawn parameters, which is the add path.
 	''' </summary>
 	Public Sub ADDTEMPLATEFILEBUTTON_Click(sender As Object, e As EventArgs)
-		Dim Fields As My.Fields = _cfg.Fields
+		Dim Fields As Fields = _cfg.Fields
 		Dim screenResult As RalnoRo.WinForms.Layout.Screens.ScreenResult = _
 		   RalnoRo.WinForms.Base.App.MainForm.OpenDialog(
 		    GetType(GALROREN.Main.Screens.TemplateFile.Editor.Configuration),
@@ -33,7 +33,7 @@ Public Class BusinessLogic
 	Public Sub KeyDown(e As KeyEventArgs)
 
 		Try
-			Dim Fields As My.Fields = _cfg.Fields
+			Dim Fields As Fields = _cfg.Fields
 
 			Select Case e.KeyCode
 				Case Keys.F11
@@ -63,7 +63,7 @@ Public Class BusinessLogic
 #Region " Data Panel "
 
 	Public Sub RefreshGrids_GridTab(sender As Object, e As EventArgs)
-		Dim Fields As My.Fields = _cfg.Fields
+		Dim Fields As Fields = _cfg.Fields
 
 		If Not Fields.Grid.IsInitialised Then Fields.Grid.Initialise()
 
@@ -80,7 +80,7 @@ Public Class BusinessLogic
 #Region " Grid Events "
 
 	Public Sub Grid_ButtonClick(sender As Object, buttonName As String, row As RalnoRo.WinForms.Controls.Grids.GridRow)
-		Dim Fields As My.Fields = _cfg.Fields
+		Dim Fields As Fields = _cfg.Fields
 		Dim buttonClick_Result As Structures.ICustomMethodResult
 		Select Case buttonName
 			Case "GRID_DOWNLOADFILEBUTTON"
@@ -115,7 +115,7 @@ Public Class BusinessLogic
 	End Sub
 
 	Friend Sub Grid_RowDoubleClick(sender As Object, row As RalnoRo.WinForms.Controls.Grids.GridRow)
-		Dim Fields As My.Fields = _cfg.Fields
+		Dim Fields As Fields = _cfg.Fields
 		' AndAlso binds tighter than OrElse, so Amendable alone opens the editor; the IsDataAction
 		' and IsModal checks apply only to ReadOnly.
 		If Fields.Grid_Columns.EditTemplateFileButton.ControlPermissions.CurrentPermissionType = PermissionType.Amendable OrElse Fields.Grid_Columns.EditTemplateFileButton.ControlPermissions.CurrentPermissionType = PermissionType.ReadOnly _
@@ -127,7 +127,7 @@ Public Class BusinessLogic
 	End Sub
 
 	Public Function Grid_DownloadFileButton_Action(row As RalnoRo.WinForms.Controls.Grids.GridRow) As Structures.ICustomMethodResult
-		Dim Fields As My.Fields = _cfg.Fields
+		Dim Fields As Fields = _cfg.Fields
 		Dim fileRefID As Integer? = row.Value(Fields.Grid_Columns.FileRefID)
 		' The target is the Downloads folder under the user profile, with a trailing backslash.
 		Dim downloadPath As String = $"{Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)}\Downloads\"
