@@ -86,7 +86,7 @@ Namespace Telerik.WinControls.UI
     Public Class RadGridView
         Inherits RadControl
 
-        Public ReadOnly GridControl As New DataGridView With {
+        Public ReadOnly GridControl As DataGridView = New NewRowDataGridView With {
             .Dock = DockStyle.Fill, .AutoGenerateColumns = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect,
             .MultiSelect = False, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False, .RowHeadersWidth = 24,
             .BackgroundColor = SystemColors.Window, .BorderStyle = BorderStyle.None, .EditMode = DataGridViewEditMode.EditOnEnter}
@@ -217,8 +217,9 @@ Namespace Telerik.WinControls.UI
             Return view?.Row
         End Function
 
+        ''' <summary>The blank row at the end, or the row the user started there (until another is started).</summary>
         Public Function IsNewRow(rowIndex As Integer) As Boolean
-            Return rowIndex >= 0 AndAlso rowIndex < GridControl.Rows.Count AndAlso GridControl.Rows(rowIndex).IsNewRow
+            Return rowIndex >= 0 AndAlso rowIndex < GridControl.Rows.Count AndAlso (GridControl.Rows(rowIndex).IsNewRow OrElse CType(GridControl, NewRowDataGridView).IsAddedRow(GetDataRow(rowIndex)))
         End Function
 
         Public Sub EndEdit()
@@ -227,6 +228,61 @@ Namespace Telerik.WinControls.UI
 
         Public Sub InvalidateRow(rowIndex As Integer)
             If rowIndex >= 0 AndAlso rowIndex < GridControl.Rows.Count Then GridControl.InvalidateRow(rowIndex)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The grid's DataGridView. Bound to a table, entering the blank row at the end adds a row to the
+    ''' table at once and moves there (the pending new-row item of the Windows Forms data binding
+    ''' loses its place under Mono when it is committed); a row added so and left without an edit
+    ''' is dropped when the next one is started.
+    ''' </summary>
+    Friend Class NewRowDataGridView
+        Inherits DataGridView
+
+        Private _isAdding As Boolean
+        Private _addedRow As DataRow
+        Private _isAddedRowEdited As Boolean
+
+        Friend Function IsAddedRow(row As DataRow) As Boolean
+            Return row IsNot Nothing AndAlso row Is _addedRow AndAlso row.RowState = DataRowState.Added
+        End Function
+
+        Protected Overrides Sub OnDataSourceChanged(e As EventArgs)
+            _addedRow = Nothing
+            MyBase.OnDataSourceChanged(e)
+        End Sub
+
+        Protected Overrides Sub OnUserAddedRow(e As DataGridViewRowEventArgs)
+            Dim view = If(DataSource Is Nothing, Nothing, TryCast(CType(BindingContext(DataSource, DataMember), CurrencyManager).List, DataView))
+            If view Is Nothing Then
+                MyBase.OnUserAddedRow(e)
+                Exit Sub
+            End If
+            ' Moving onto the added row from here must not start another.
+            If _isAdding Then Exit Sub
+            _isAdding = True
+            Try
+                Dim columnIndex = If(CurrentCell Is Nothing, Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).First().Index, CurrentCell.ColumnIndex)
+                If IsAddedRow(_addedRow) AndAlso Not _isAddedRowEdited Then _addedRow.Delete()
+                Dim row = view.Table.NewRow()
+                view.Table.Rows.Add(row)
+                _addedRow = row
+                _isAddedRowEdited = False
+                For i = 0 To view.Count - 1
+                    If view(i).Row Is row Then
+                        CurrentCell = Rows(i).Cells(columnIndex)
+                        Exit For
+                    End If
+                Next
+            Finally
+                _isAdding = False
+            End Try
+        End Sub
+
+        Protected Overrides Sub OnCellValueChanged(e As DataGridViewCellEventArgs)
+            If e.RowIndex >= 0 AndAlso e.RowIndex < Rows.Count AndAlso IsAddedRow(TryCast(Rows(e.RowIndex).DataBoundItem, DataRowView)?.Row) Then _isAddedRowEdited = True
+            MyBase.OnCellValueChanged(e)
         End Sub
     End Class
 

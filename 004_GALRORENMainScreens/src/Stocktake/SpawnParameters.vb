@@ -1,6 +1,6 @@
 Imports RalnoRo.WinForms
 Imports GALROREN.Common
-Namespace Stocktake
+Namespace Stocktake.Details
   ''' <summary>
   ''' Options for opening the stocktake screen on a given stocktake, tab or filter location.
   ''' </summary>

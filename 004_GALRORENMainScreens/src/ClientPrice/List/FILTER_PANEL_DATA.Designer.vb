@@ -17,7 +17,7 @@ Module FILTER_PANEL_DATA
         If fields.ClientIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Read Then
 
             If ClientID_CACHEITEM Is Nothing Then Return False
-            If Not Common.Helpers.RENNONOR.DataLayer.Client_SimpleList.CacheExists(ClientID_CACHEITEM.CacheItemID) Or ClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+            If Not Common.Helpers.APSV.DataLayer.Client_SimpleList.CacheExists(ClientID_CACHEITEM.CacheItemID) Or ClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                 ClientID_CACHEITEM = Nothing
                 Return False
             End If
@@ -26,7 +26,7 @@ Module FILTER_PANEL_DATA
         If fields.InvoiceLineTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Read Then
 
             If InvoiceLineTypeID_CACHEITEM Is Nothing Then Return False
-            If Not Common.Helpers.RENNONOR.DataLayer.InvoiceLineType_SimpleList.CacheExists(InvoiceLineTypeID_CACHEITEM.CacheItemID) Or InvoiceLineTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+            If Not Common.Helpers.APSV.DataLayer.InvoiceLineType_SimpleList.CacheExists(InvoiceLineTypeID_CACHEITEM.CacheItemID) Or InvoiceLineTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                 InvoiceLineTypeID_CACHEITEM = Nothing
                 Return False
             End If
@@ -35,7 +35,7 @@ Module FILTER_PANEL_DATA
         If fields.AssetTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Read Then
 
             If AssetTypeID_CACHEITEM Is Nothing Then Return False
-            If Not Common.Helpers.RENNONOR.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or AssetTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+            If Not Common.Helpers.APSV.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or AssetTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                 AssetTypeID_CACHEITEM = Nothing
                 Return False
             End If
@@ -44,7 +44,7 @@ Module FILTER_PANEL_DATA
         If fields.SmartMeterGroupIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Read Then
 
             If SmartMeterGroupID_CACHEITEM Is Nothing Then Return False
-            If Not Common.Helpers.RENNONOR.DataLayer.SmartMeterGroup.CacheExists(SmartMeterGroupID_CACHEITEM.CacheItemID) Or SmartMeterGroupID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+            If Not Common.Helpers.APSV.DataLayer.SmartMeterGroup.CacheExists(SmartMeterGroupID_CACHEITEM.CacheItemID) Or SmartMeterGroupID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                 SmartMeterGroupID_CACHEITEM = Nothing
                 Return False
             End If
@@ -53,7 +53,7 @@ Module FILTER_PANEL_DATA
         If fields.HazardGroupIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Read Then
 
             If HazardGroupID_CACHEITEM Is Nothing Then Return False
-            If Not Common.Helpers.RENNONOR.DataLayer.HazardGroup.CacheExists(HazardGroupID_CACHEITEM.CacheItemID) Or HazardGroupID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+            If Not Common.Helpers.APSV.DataLayer.HazardGroup.CacheExists(HazardGroupID_CACHEITEM.CacheItemID) Or HazardGroupID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                 HazardGroupID_CACHEITEM = Nothing
                 Return False
             End If
@@ -62,7 +62,7 @@ Module FILTER_PANEL_DATA
         If fields.AssetModelIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Read Then
 
             If AssetModelID_CACHEITEM Is Nothing Then Return False
-            If Not Common.Helpers.RENNONOR.DataLayer.AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID) Or AssetModelID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+            If Not Common.Helpers.APSV.DataLayer.AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID) Or AssetModelID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                 AssetModelID_CACHEITEM = Nothing
                 Return False
             End If

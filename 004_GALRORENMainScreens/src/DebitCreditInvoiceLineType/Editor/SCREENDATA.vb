@@ -20,14 +20,14 @@ Module SCREENDATA
 	Function IsValid() As Boolean
 		If CacheItem Is Nothing Then Return False
 		' Or evaluates both sides, and an expiry equal to Date.Now already counts as expired.
-		If Not GALROREN.Common.Helpers.RENNONOR.DataLayer.DebitCreditInvoiceLineType.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= Date.Now Then
+		If Not GALROREN.Common.Helpers.APSV.DataLayer.DebitCreditInvoiceLineType.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= Date.Now Then
 			CacheItem = Nothing
 			' Return Nothing in a Boolean function yields False.
 			Return Nothing
 		End If
 
 		If Not InvoiceTypeIDComboBox_CACHEITEM Is Nothing Then
-			If Not GALROREN.Common.Helpers.RENNONOR.DataLayer.InvoiceType.CacheExists(InvoiceTypeIDComboBox_CACHEITEM.CacheItemID) Or InvoiceTypeIDComboBox_CACHEITEM.ExpiryDateTime <= Date.Now Then
+			If Not GALROREN.Common.Helpers.APSV.DataLayer.InvoiceType.CacheExists(InvoiceTypeIDComboBox_CACHEITEM.CacheItemID) Or InvoiceTypeIDComboBox_CACHEITEM.ExpiryDateTime <= Date.Now Then
 				' Once cleared, a later call skips this block, so it can return True without a
 				' combo cache item.
 				InvoiceTypeIDComboBox_CACHEITEM = Nothing
@@ -36,7 +36,7 @@ Module SCREENDATA
 		End If
 
 		If Not NominalCodeIDComboBox_CACHEITEM Is Nothing Then
-			If Not GALROREN.Common.Helpers.RENNONOR.DataLayer.NominalCode.CacheExists(NominalCodeIDComboBox_CACHEITEM.CacheItemID) Or NominalCodeIDComboBox_CACHEITEM.ExpiryDateTime <= Date.Now Then
+			If Not GALROREN.Common.Helpers.APSV.DataLayer.NominalCode.CacheExists(NominalCodeIDComboBox_CACHEITEM.CacheItemID) Or NominalCodeIDComboBox_CACHEITEM.ExpiryDateTime <= Date.Now Then
 				NominalCodeIDComboBox_CACHEITEM = Nothing
 				Return Nothing
 			End If

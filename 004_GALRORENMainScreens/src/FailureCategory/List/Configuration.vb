@@ -71,7 +71,7 @@ Namespace FailureCategory.List
 
             ' The permission check comes before any part is built. On Access Denied the method
             ' returns and leaves fields, binder, logic, controller and view unset.
-            If Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType(ScreenTitle) = Constants.PermissionType.AccessDenied Then
+            If Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType(ScreenTitle) = Security.PermissionType.AccessDenied Then
                 AccessDenied($"User has Access Denied permission for {ScreenTitle} Security Group", "You do not have permission to access to this screen")
                 Return
             End If
@@ -276,9 +276,9 @@ Namespace FailureCategory.List
                     contentParentPanel.Visible = isVisible
                     ' there are times when a screen doesnt contain a content panel... IsContentVisible MUST remain whatever the screen logic last set it at
                     If isVisible Then
-                        .FilterPanelCollapseButton.ControlPermissions.ModalPermissionType = Constants.PermissionType.ReadOnly
+                        .FilterPanelCollapseButton.ControlPermissions.ModalPermissionType = Security.PermissionType.ReadOnly
                     Else
-                        .FilterPanelCollapseButton.ControlPermissions.ModalPermissionType = Constants.PermissionType.AccessDenied
+                        .FilterPanelCollapseButton.ControlPermissions.ModalPermissionType = Security.PermissionType.AccessDenied
                     End If
                 End If
             End With

@@ -31,14 +31,14 @@ Namespace FailureCategory.List
         Public Sub Refresh_Grid()
             With _cfg.Fields
                 Try
-                    Grid_DATA.CacheItem = Helpers.APSV.DataLayer.FailureCategory_List.Get(choice_item:=.ServiceItemTypeIDFilterComboBox.SelectedValue,
-                                                                                                     choice_SearchCriteria:=CStr(.DBSearchTextFilterTextBox.Value))
+                    Grid_DATA.CacheItem = Common.Helpers.APSV.DataLayer.FailureCategory_List.Get(ServiceItemTypeID:=.ServiceItemTypeIDFilterComboBox.SelectedValue,
+                                                                                                     DBSearchText:=CStr(.DBSearchTextFilterTextBox.Value))
 
                     ' A failed fetch becomes a ScreenDataException, which is handled below by
                     ' aborting the screen.
-                    If Not Grid_DATA.CacheItem.Success Then Throw New Common.Structures.ScreenDataException(Grid_DATA.CacheItem, switchbackTopLevelParameterText:=False, switchbackTopLevelUserErrorMessage:=False)
+                    If Not Grid_DATA.CacheItem.Success Then Throw New Common.Structures.ScreenDataException(Grid_DATA.CacheItem, isSingleRowDataError:=False, isEmptyDataError:=False)
 
-                    .Grid.ControlPermissions.RuntimePermissionType = Constants.PermissionType.ReadOnly
+                    .Grid.ControlPermissions.RuntimePermissionType = Security.PermissionType.ReadOnly
 
                     Dim gridData As DataTable = Grid_DATA.CacheItem.Data
 
@@ -79,21 +79,21 @@ Namespace FailureCategory.List
                             End If
                         Next
                         If rowsNotFound.Count > 0 Then
-                            Helpers.MessageBoxHelper.ShowOK($"Some row error(s) could not be displayed on the grid as the related grid row no longer exists. The related grid row may have been updated or deleted by another user.{vbCrLf}{vbCrLf}" & $"Rows affected:{vbCrLf}{vbCrLf}{String.Join(vbCrLf, rowsNotFound.ToArray())}")
+                            RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK($"Some row error(s) could not be displayed on the grid as the related grid row no longer exists. The related grid row may have been updated or deleted by another user.{vbCrLf}{vbCrLf}" & $"Rows affected:{vbCrLf}{vbCrLf}{String.Join(vbCrLf, rowsNotFound.ToArray())}")
                         End If
 
                         ' The error button shows if at least one error row landed on the grid. For
                         ' example, 3 error rows with 1 not found gives 3 > 1, so it shows. If 2 of
                         ' 2 are not found, it is hidden.
                         If _cfg.Fields.Grid.ErrorData.Rows.Count > rowsNotFound.Count Then
-                            Screens.FailureCategory.List.Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Constants.PermissionType.Modal
+                            Screens.FailureCategory.List.Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Security.PermissionType.Modal
                         Else
-                            Screens.FailureCategory.List.Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Constants.PermissionType.AccessDenied
+                            Screens.FailureCategory.List.Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Security.PermissionType.AccessDenied
                         End If
 
                         _cfg.Fields.Grid.IsDirty = True
                     Else
-                        Screens.FailureCategory.List.Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Constants.PermissionType.AccessDenied
+                        Screens.FailureCategory.List.Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Security.PermissionType.AccessDenied
                         _cfg.Fields.Grid.IsDirty = False
                     End If
 
@@ -128,9 +128,9 @@ Namespace FailureCategory.List
                     .DBSearchTextFilterTextBox.Value = Nothing
                 End If
 
-                FILTER_PANEL_DATA.ServiceItemTypeID_CACHEITEM = Helpers.APSV.DataLayer.ServiceItemType.Get()
+                FILTER_PANEL_DATA.ServiceItemTypeID_CACHEITEM = Common.Helpers.APSV.DataLayer.ServiceItemType.Get()
 
-                If Not FILTER_PANEL_DATA.ServiceItemTypeID_CACHEITEM.Success Then Throw New Common.Structures.ScreenDataException(FILTER_PANEL_DATA.ServiceItemTypeID_CACHEITEM, switchbackTopLevelParameterText:=False, switchbackTopLevelUserErrorMessage:=False)
+                If Not FILTER_PANEL_DATA.ServiceItemTypeID_CACHEITEM.Success Then Throw New Common.Structures.ScreenDataException(FILTER_PANEL_DATA.ServiceItemTypeID_CACHEITEM, isSingleRowDataError:=False, isEmptyDataError:=False)
                 .ServiceItemTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ServiceItemTypeID_CACHEITEM.Data,
                                             Silos.ServiceItemType.Fields.SERVICEITEMTYPEID,
                                             Silos.ServiceItemType.Fields.SERVICEITEMTYPENAME)
@@ -140,9 +140,9 @@ Namespace FailureCategory.List
                 ' Filters_IsValid returns True for any filter state, so the filter button is
                 ' always set to ReadOnly here.
                 If _cfg.DataBinder.Filters_IsValid Then
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Constants.PermissionType.ReadOnly
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Security.PermissionType.ReadOnly
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Constants.PermissionType.AccessDenied
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Security.PermissionType.AccessDenied
                 End If
             End With
         End Sub

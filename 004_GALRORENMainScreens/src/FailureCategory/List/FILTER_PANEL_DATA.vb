@@ -11,7 +11,7 @@ Friend Module FILTER_PANEL_DATA
 
             If ServiceItemTypeID_CACHEITEM Is Nothing Then Return False
 
-            If Not GALROREN.Common.Helpers.RENNONOR.DataLayer.ServiceItemType.CacheExists(ServiceItemTypeID_CACHEITEM.CacheItemID) _
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.ServiceItemType.CacheExists(ServiceItemTypeID_CACHEITEM.CacheItemID) _
             Or Date.Compare(ServiceItemTypeID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0 Then
 
                 ServiceItemTypeID_CACHEITEM = Nothing

@@ -130,7 +130,7 @@ Namespace FailureCategory.List
             ' labels.
             Me.Filter_ValidationLabel = New WinForms.Controls.Labels.Label() With {
                 .Caption = "",
-                .Font = WinForms.Helpers.StyleHelper.GetFont(size:=8, bold:=True),
+                .Font = WinForms.Helpers.StyleHelper.GetFont(fontSize:=8, isBold:=True),
                 .ForeColor = Color.FromArgb(255, 247, 91)
             }
 

@@ -9,7 +9,7 @@ Friend Module Grid_DATA
 
         ' Expiry equal to now counts as expired; clearing the stale entry makes later calls fail
         ' without a lookup.
-        If Not GALROREN.Common.Helpers.RENNONOR.DataLayer.FailureCategory_List.CacheExists(CacheItem.CacheItemID) _
+        If Not GALROREN.Common.Helpers.APSV.DataLayer.FailureCategory_List.CacheExists(CacheItem.CacheItemID) _
         Or Date.Compare(CacheItem.ExpiryDateTime, Date.Now) <= 0 Then
 
             CacheItem = Nothing

@@ -557,9 +557,9 @@ Namespace RepatAssetAction.Details
                 ' three-valued: when either import flag is Nothing, hasPendingImport and
                 ' hasNoPendingImport can both be False.
                 Return New State(
-                    hasNoRepatAssetAction:=Not .RepatAssetActionID.HasValue,
-                    hasRepatAssetAction:=.RepatAssetActionID.HasValue,
-                    hasPendingImport:=(ExactMatch(.HasRepatAssetActionImport_InvalidImport, True) OrElse ExactMatch(.HasRepatAssetActionImport_ValidImport, True)),
+                    Add:=Not .RepatAssetActionID.HasValue,
+                    Edit:=.RepatAssetActionID.HasValue,
+                    HasImport:=(ExactMatch(.HasRepatAssetActionImport_InvalidImport, True) OrElse ExactMatch(.HasRepatAssetActionImport_ValidImport, True)),
                     hasNoPendingImport:=(ExactMatch(.HasRepatAssetActionImport_InvalidImport, False) AndAlso ExactMatch(.HasRepatAssetActionImport_ValidImport, False)),
                     hasNoRepatAssetAction_InvalidImportGridData:=(RepatAssetAction_InvalidImportGrid_DATA.CacheItem Is Nothing OrElse RepatAssetAction_InvalidImportGrid_DATA.CacheItem.Data.IsEmpty),
                     hasNoRepatAssetAction_ValidImportGridData:=(RepatAssetAction_ValidImportGrid_DATA.CacheItem Is Nothing OrElse RepatAssetAction_ValidImportGrid_DATA.CacheItem.Data.IsEmpty),

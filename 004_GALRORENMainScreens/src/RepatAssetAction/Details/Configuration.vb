@@ -118,7 +118,7 @@ Namespace RepatAssetAction.Details
 				_customMethods.Initialise()
 				' The discard-changes prompt is suppressed because nothing has been edited at this
 				' point.
-				_fields.Tabs.SelectDefaultTab(suppressDiscardChangesMessage:=True)
+				Fields.Tabs.SelectDefaultTab(suppressDiscardChangesMessage:=True)
 
 				_view.Initialise()
 

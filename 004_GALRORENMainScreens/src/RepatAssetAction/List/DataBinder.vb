@@ -89,8 +89,8 @@ Public Class DataBinder
                                 'store message about missing result data
                                 Dim errorText As String = r.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
 
-                                MissingRows.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.RepatAssetActionID.ColumnName, errorKey, Constants.vbNewLine,
-                                                                        If(errorText.Substring(errorText.IndexOf("*"c)) & Constants.vbNewLine, "")))
+                                MissingRows.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.RepatAssetActionID.ColumnName, errorKey, Microsoft.VisualBasic.Constants.vbNewLine,
+                                                                        If(errorText.Substring(errorText.IndexOf("*"c)) & Microsoft.VisualBasic.Constants.vbNewLine, "")))
 
                             Else
                                 'replace row data
@@ -113,8 +113,8 @@ Public Class DataBinder
                     If MissingRows.Count > 0 Then
 
                         RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(String.Format("Some row error(s) could not be displayed on the grid as the related grid row no longer exists. The related grid row may have been updated or deleted by another user.{0}" &
-                                                                                           "Rows affected:{1}{2}", Constants.vbNewLine & Constants.vbNewLine, Constants.vbNewLine & Constants.vbNewLine,
-                                                                                           String.Join(Constants.vbNewLine, MissingRows.ToArray())))
+                                                                                           "Rows affected:{1}{2}", Microsoft.VisualBasic.Constants.vbNewLine & Microsoft.VisualBasic.Constants.vbNewLine, Microsoft.VisualBasic.Constants.vbNewLine & Microsoft.VisualBasic.Constants.vbNewLine,
+                                                                                           String.Join(Microsoft.VisualBasic.Constants.vbNewLine, MissingRows.ToArray())))
 
                     End If
 

@@ -404,7 +404,7 @@ Namespace SalesOrder.Details
 #Region "Open child screen"
 						Case "SALESORDERLINEGRID_EDITSALESORDERLINEBUTTON"
 							If row.Value(.SalesOrderLineGrid_Columns.SalesOrderLineID) IsNot Nothing then
-								Dim result As ScreenResult = App.MainForm.OpenDialog(GetType(SalesOrderLine.Editor.Configuration), New SalesOrderLine.Editor.SpawnParameters With {.SalesOrderLineID = DirectCast(row.Value(.SalesOrderLineGrid_Columns.SalesOrderLineID), Integer?)})
+								Dim result As ScreenResult = App.MainForm.OpenDialog(GetType(SalesOrderLine.Editor.Configuration), New SalesOrderLine.Editor.SpawnParameters With {.SalesOrderLineID = DirectCast(row.Value(Fields.SalesOrderLineGrid_Columns.SalesOrderLineID), Integer?)})
 								' Refresh on any result except Cancel, and also on Cancel when
 								' row-version validation was flagged. This way a row-version
 								' mismatch still leads to reloaded data.
@@ -443,24 +443,24 @@ Namespace SalesOrder.Details
 
 						Case "SALESORDERLINEGRID_EDITASSETBUTTON"
 							If row.Value(.SalesOrderLineGrid_Columns.SalesOrderLineID) IsNot Nothing then
-								App.MainForm.OpenScreen(GetType(Asset.Details.Configuration), New Asset.Details.SpawnParameters With {.AssetID = DirectCast(row.Value(.SalesOrderLineGrid_Columns.AssetID), Integer?)})
+								App.MainForm.OpenScreen(GetType(Asset.Details.Configuration), New Asset.Details.SpawnParameters With {.AssetID = DirectCast(row.Value(Fields.SalesOrderLineGrid_Columns.AssetID), Integer?)})
 							End If
 
 						Case "SALESORDERLINEGRID_EDITORIGINALSERVICECONTRACTBUTTON"
 							If row.Value(.SalesOrderLineGrid_Columns.SalesOrderLineID) IsNot Nothing then
-								App.MainForm.OpenScreen(GetType(ServiceContract.Details.Configuration), New ServiceContract.Details.SpawnParameters With {.ServiceContractID = DirectCast(row.Value(.SalesOrderLineGrid_Columns.OriginalServiceContractID), Integer?)})
+								App.MainForm.OpenScreen(GetType(ServiceContract.Details.Configuration), New ServiceContract.Details.SpawnParameters With {.ServiceContractID = DirectCast(row.Value(Fields.SalesOrderLineGrid_Columns.OriginalServiceContractID), Integer?)})
 							End If
 
 						Case "SALESORDERLINEGRID_EDITSERVICECONTRACTBUTTON"
 							If row.Value(.SalesOrderLineGrid_Columns.SalesOrderLineID) IsNot Nothing then
-								App.MainForm.OpenScreen(GetType(ServiceContract.Details.Configuration), New ServiceContract.Details.SpawnParameters With {.ServiceContractID = DirectCast(row.Value(.SalesOrderLineGrid_Columns.ServiceContractID), Integer?)})
+								App.MainForm.OpenScreen(GetType(ServiceContract.Details.Configuration), New ServiceContract.Details.SpawnParameters With {.ServiceContractID = DirectCast(row.Value(Fields.SalesOrderLineGrid_Columns.ServiceContractID), Integer?)})
 							End If
 
 						Case "SALESORDERLINEGRID_EDITDISPATCHORDERBUTTON"
 							If row.Value(.SalesOrderLineGrid_Columns.SalesOrderLineID) IsNot Nothing then
 								' The dispatch screen is told it was opened from a sales-order
 								' line.
-								App.MainForm.OpenScreen(GetType(DispatchOrder.Details.Configuration), New DispatchOrder.Details.SpawnParameters With {.DispatchOrderID = DirectCast(row.Value(.SalesOrderLineGrid_Columns.DispatchOrderID), Integer?), .IsSalesOrderLineTab = True})
+								App.MainForm.OpenScreen(GetType(DispatchOrder.Details.Configuration), New DispatchOrder.Details.SpawnParameters With {.DispatchOrderID = DirectCast(row.Value(Fields.SalesOrderLineGrid_Columns.DispatchOrderID), Integer?), .IsSalesOrderLineTab = True})
 							End If
 
 						Case "SALESORDERLINEGRID_EDITSALESORDER_TRANSFERTOBUTTON"
@@ -468,12 +468,12 @@ Namespace SalesOrder.Details
 								' The transfer-to and transfer-from buttons open another instance
 								' of this same sales-order screen, for the order linked on the
 								' row.
-								App.MainForm.OpenScreen(GetType(Configuration), New SpawnParameters With {.SalesOrderID = DirectCast(row.Value(.SalesOrderLineGrid_Columns.TransferToSalesOrderID), Integer?)})
+								App.MainForm.OpenScreen(GetType(Configuration), New SpawnParameters With {.SalesOrderID = DirectCast(row.Value(Fields.SalesOrderLineGrid_Columns.TransferToSalesOrderID), Integer?)})
 							End If
 
 						Case "SALESORDERLINEGRID_EDITSALESORDER_TRANSFERFROMBUTTON"
 							If row.Value(.SalesOrderLineGrid_Columns.SalesOrderLineID) IsNot Nothing then
-								App.MainForm.OpenScreen(GetType(Configuration), New SpawnParameters With {.SalesOrderID = DirectCast(row.Value(.SalesOrderLineGrid_Columns.TransferFromSalesOrderID), Integer?)})
+								App.MainForm.OpenScreen(GetType(Configuration), New SpawnParameters With {.SalesOrderID = DirectCast(row.Value(Fields.SalesOrderLineGrid_Columns.TransferFromSalesOrderID), Integer?)})
 							End If
 #End Region  
 				End Select

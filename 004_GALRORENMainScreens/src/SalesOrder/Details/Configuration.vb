@@ -374,7 +374,7 @@ Public Class Configuration
         Case "SalesOrderFile"
           If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderFileTab(Nothing, Nothing)
           If IsAbortAndClose Then Exit Sub
-          _businessLogic.SalesOrderFile_RefreshControlPermissions()
+          _businessLogic.SalesOrderFile_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
         ' The audit trail has no refresh step here.
         Case "AuditTrail"
       End Select

@@ -329,7 +329,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
 
                         If row(.Grid_Columns.SalesOrderLineID) IsNot Nothing Then
 
-                            App.MainForm.OpenScreen(GetType(Screens.Asset.Details.Configuration), New Screens.Asset.Details.SpawnParameters() With {.AssetID = CInt(row(.Grid_Columns.AssetID))})
+                            App.MainForm.OpenScreen(GetType(Screens.Asset.Details.Configuration), New Screens.Asset.Details.SpawnParameters() With {.AssetID = CInt(row(Fields.Grid_Columns.AssetID))})
 
                         End If
 

@@ -242,7 +242,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
                         ' Exit Sub inside the Try still runs the Finally block, so an abort raised
                         ' by the grid refresh is still reported.
                         If IsAbortAndClose Then Exit Sub
-                        _businessLogic.Grid_RefreshControlPermissions()
+                        _businessLogic.Grid_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                 End Select
 
@@ -286,7 +286,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
                     ' After an abort the dirty flag is reset, so the next Refresh does not reload
                     ' controls because of data from the failed pass.
                     DataBinder.IsDirty = False
-                    BusinessLogic.Grid_RefreshControlPermissions()
+                    BusinessLogic.Grid_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                     MainForm.ScreenCriticalError(Me)
                 End If
             End Try

@@ -136,8 +136,8 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
                             ' consignment clients, limited to repatriation.
                             Dim spawnParameters As New Screens.DispatchOrder.List.SpawnParameters With {
                                 .FilterDispatchOrderStatusID = 1,
-                                .OwnerClientID = row.Value(.Grid_Columns.CompositeOwnerClientID),
-                                .ConsignmentClientID = row.Value(.Grid_Columns.ConsignmentClientID),
+                                .OwnerClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID),
+                                .ConsignmentClientID = row.Value(Fields.Grid_Columns.ConsignmentClientID),
                                 .IsRepatriation = True
                             }
                             MainForm.OpenScreen(GetType(Screens.DispatchOrder.List.Configuration), spawnParameters, False)
@@ -150,9 +150,9 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
                             ' clients, with the approval date preset to APSV.SysDate.
                             Dim spawnParameters As New Screens.SalesOrderLine_BatchDestructionApproval.Details.SpawnParameters With {
                                 .AssetStatusID = 20,
-                                .AssetTypeID = row.Value(.Grid_Columns.AssetTypeID),
-                                .CompositeOwnerClientID = row.Value(.Grid_Columns.CompositeOwnerClientID),
-                                .ConsignmentClientID = row.Value(.Grid_Columns.ConsignmentClientID),
+                                .AssetTypeID = row.Value(Fields.Grid_Columns.AssetTypeID),
+                                .CompositeOwnerClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID),
+                                .ConsignmentClientID = row.Value(Fields.Grid_Columns.ConsignmentClientID),
                                 .DestructionApprovedDate = APSV.SysDate
                             }
                             MainForm.OpenScreen(GetType(Screens.SalesOrderLine_BatchDestructionApproval.Details.Configuration), spawnParameters, False)

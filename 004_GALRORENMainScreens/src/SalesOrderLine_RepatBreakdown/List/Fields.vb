@@ -386,7 +386,7 @@ Public Class Fields
         Tabs = New TabStrip(New List(Of Tab)({GridTab}), "Grid")
         ' CType fails with InvalidCastException if _cfg is not convertible to Base.Configuration.
         ' If _cfg is Nothing, Nothing is passed on.
-        Tabs.UseCustomKeyHandlers(CType(_cfg, Base.Configuration))
+        Tabs.UseCustomKeyHandlers(CType(_cfg, RalnoRo.WinForms.Base.Configuration))
     End Sub
 
 #End Region

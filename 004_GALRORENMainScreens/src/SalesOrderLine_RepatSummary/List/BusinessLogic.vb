@@ -172,7 +172,7 @@ Namespace SalesOrderLine_RepatSummary.List
 			        If row.Value(.Grid_Columns.CompositeOwnerClientID) Is Nothing Then Exit Sub
 
 			        ' The same column fills both ClientID and OwnerClientID on the new action.
-			        Dim result As ScreenResult = App.MainForm.OpenDialog(GetType(RepatAssetAction.Editor.Configuration), New RepatAssetAction.Editor.SpawnParameters With {.ClientID = row.Value(.Grid_Columns.CompositeOwnerClientID), .OwnerClientID = row.Value(.Grid_Columns.CompositeOwnerClientID)})
+			        Dim result As ScreenResult = App.MainForm.OpenDialog(GetType(RepatAssetAction.Editor.Configuration), New RepatAssetAction.Editor.SpawnParameters With {.ClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID), .OwnerClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID)})
 
 			        ' The Details screen opens only when the editor was not cancelled and returned
 			        ' an action ID. The null-conditional keeps a missing Fields object from
@@ -185,13 +185,13 @@ Namespace SalesOrderLine_RepatSummary.List
 
 			        If row.Value(.Grid_Columns.CompositeOwnerClientID) Is Nothing Then Exit Sub
 
-			        App.MainForm.OpenScreen(GetType(RepatAssetAction.Details.Configuration), New RepatAssetAction.Details.SpawnParameters With {.RepatAssetActionID = row.Value(.Grid_Columns.RepatAssetActionID)}, False)
+			        App.MainForm.OpenScreen(GetType(RepatAssetAction.Details.Configuration), New RepatAssetAction.Details.SpawnParameters With {.RepatAssetActionID = row.Value(Fields.Grid_Columns.RepatAssetActionID)}, False)
 
 			      Case "GRID_EDITSALESORDERLINE_REPATASSETDECISIONINPROGRESSBUTTON"
 
 			        If row.Value(.Grid_Columns.CompositeOwnerClientID) Is Nothing Then Exit Sub
 
-			        App.MainForm.OpenScreen(GetType(SalesOrderLine_RepatAssetDecisionInProgress.Details.Configuration), New SalesOrderLine_RepatAssetDecisionInProgress.Details.SpawnParameters With {.ClientID = row.Value(.Grid_Columns.CompositeOwnerClientID)}, False)
+			        App.MainForm.OpenScreen(GetType(SalesOrderLine_RepatAssetDecisionInProgress.Details.Configuration), New SalesOrderLine_RepatAssetDecisionInProgress.Details.SpawnParameters With {.ClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID)}, False)
 
 			      Case "GRID_VIEWSALESORDERLINE_REPATASSETDISPATCHDESTRUCTIONBUTTON"
 
@@ -203,19 +203,19 @@ Namespace SalesOrderLine_RepatSummary.List
 
 			        If row.Value(.Grid_Columns.CompositeOwnerClientID) Is Nothing Then Exit Sub
 
-			        App.MainForm.OpenScreen(GetType(SalesOrderLine_RepatBreakdown.List.Configuration), New SalesOrderLine_RepatBreakdown.List.SpawnParameters With {.CompositeOwnerClientID = row.Value(.Grid_Columns.CompositeOwnerClientID)}, False)
+			        App.MainForm.OpenScreen(GetType(SalesOrderLine_RepatBreakdown.List.Configuration), New SalesOrderLine_RepatBreakdown.List.SpawnParameters With {.CompositeOwnerClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID)}, False)
 
 			      Case "GRID_EDITCLIENTBUTTON"
 
 			        If row.Value(.Grid_Columns.CompositeOwnerClientID) Is Nothing Then Exit Sub
 
-			        App.MainForm.OpenScreen(GetType(Client.Details.Configuration), New Client.Details.SpawnParameters With {.ClientID = row.Value(.Grid_Columns.CompositeOwnerClientID)}, False)
+			        App.MainForm.OpenScreen(GetType(Client.Details.Configuration), New Client.Details.SpawnParameters With {.ClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID)}, False)
 
 			      Case "GRID_EDITEXCELIMPORT_UNDOREPATASSETACTIONBUTTON"
 
 			        If row.Value(.Grid_Columns.CompositeOwnerClientID) Is Nothing Then Exit Sub
 
-			        Dim result As ScreenResult = App.MainForm.OpenDialog(GetType(ExcelImport_UndoRepatAssetAction.Editor.Configuration), New ExcelImport_UndoRepatAssetAction.Editor.SpawnParameters With {.ClientID = row.Value(.Grid_Columns.CompositeOwnerClientID)})
+			        Dim result As ScreenResult = App.MainForm.OpenDialog(GetType(ExcelImport_UndoRepatAssetAction.Editor.Configuration), New ExcelImport_UndoRepatAssetAction.Editor.SpawnParameters With {.ClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID)})
 
 			        ' The undo-import details open with the ClientID returned by the editor, not
 			        ' the row's value.
@@ -233,7 +233,7 @@ Namespace SalesOrderLine_RepatSummary.List
 
 			        If row.Value(.Grid_Columns.CompositeOwnerClientID) Is Nothing Then Exit Sub
 
-			        App.MainForm.OpenScreen(GetType(SalesOrderLine_UpdateOwnerClient.Details.Configuration), New SalesOrderLine_UpdateOwnerClient.Details.SpawnParameters With {.OwnerClientID = row.Value(.Grid_Columns.CompositeOwnerClientID)}, False)
+			        App.MainForm.OpenScreen(GetType(SalesOrderLine_UpdateOwnerClient.Details.Configuration), New SalesOrderLine_UpdateOwnerClient.Details.SpawnParameters With {.OwnerClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID)}, False)
 
 			    End Select
 			End With
@@ -316,7 +316,7 @@ Namespace SalesOrderLine_RepatSummary.List
 				Dim confirmation As Boolean = True
 				Dim result As Framework.ProcResult
 				' A successful result means the schedule was queued, not that any email was sent.
-				result = DBSchedule_Immediate.Execute(643, Nothing)
+				result = APSV.DataLayer.DBSchedule_Immediate.Execute(643, Nothing)
 				If Not result.Success Then
 
 					confirmation = False
@@ -348,7 +348,7 @@ Namespace SalesOrderLine_RepatSummary.List
 				' The anonymous member name becomes the JSON key, e.g.
 				' {"CompositeOwnerClientID":123}. Renaming the member changes the payload that
 				' schedule 642 receives.
-				result = DBSchedule_Immediate.Execute(642, JsonConvert.SerializeObject(New With {.CompositeOwnerClientID = row.Value(.Grid_Columns.CompositeOwnerClientID)}))
+				result = APSV.DataLayer.DBSchedule_Immediate.Execute(642, JsonConvert.SerializeObject(New With {.CompositeOwnerClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID)}))
 				If Not result.Success Then
 
 					confirmation = False
@@ -371,7 +371,7 @@ Namespace SalesOrderLine_RepatSummary.List
 				' This calls the same schedule as the per-row emailer, with Nothing instead of a
 				' client payload. Unlike the other two emailer methods, it asks for no
 				' confirmation, so the PreNav check in the button handler is the only gate.
-				result = DBSchedule_Immediate.Execute(642, Nothing)
+				result = APSV.DataLayer.DBSchedule_Immediate.Execute(642, Nothing)
 				If Not result.Success Then
 
 					confirmation = False

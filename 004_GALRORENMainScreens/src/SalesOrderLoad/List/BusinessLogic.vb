@@ -372,7 +372,7 @@ Public Class BusinessLogic
       ' right after. Refilling the list therefore does not run the haulier change handler part way
       ' through.
       RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = True
-      cmpFIELDS.HaulierIDFilterComboBox.Initialize(FILTER_PANEL_DATA.HaulierID_CACHEITEM.Data, Haulier.Fields.HAULIERID, Haulier.Fields.HAULIERNAME)
+      cmpFIELDS.HaulierIDFilterComboBox.Initialize(FILTER_PANEL_DATA.HaulierID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Haulier.Fields.HAULIERID, GALROREN.Common.DAL.Silos.Haulier.Fields.HAULIERNAME)
       RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
       cmpFIELDS.HaulierIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Enabled
       Grid_DATA.CacheItem = Nothing

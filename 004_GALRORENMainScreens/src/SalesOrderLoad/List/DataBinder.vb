@@ -213,7 +213,7 @@ Public Class DataBinder
         ' after the haulier type combo at 175.
         FILTER_PANEL_DATA.HaulierID_CACHEITEM = APSV.DataLayer.Haulier.Get(screenFields.HaulierTypeIDFilterComboBox.SelectedValue, False)
         If FILTER_PANEL_DATA.HaulierID_CACHEITEM.Success = False Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.HaulierID_CACHEITEM, False, False)
-        screenFields.HaulierIDFilterComboBox.Initialize(FILTER_PANEL_DATA.HaulierID_CACHEITEM.Data, Haulier.Fields.HAULIERID, Haulier.Fields.HAULIERNAME)
+        screenFields.HaulierIDFilterComboBox.Initialize(FILTER_PANEL_DATA.HaulierID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Haulier.Fields.HAULIERID, GALROREN.Common.DAL.Silos.Haulier.Fields.HAULIERNAME)
 
         'FilterSalesOrderIDFilterSelector
         FilterSalesOrderIDFilterSelector_SetDisplayValue()

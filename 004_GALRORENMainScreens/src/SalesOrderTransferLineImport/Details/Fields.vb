@@ -22,7 +22,7 @@ Namespace SalesOrderTransferLineImport.Details
         ''' Kept only so the tab strip can be given it at the end of the constructor. It is assigned
         ''' first, so it is already set when that call happens.
         ''' </summary>
-        Private ReadOnly _cfg As Base.Configuration
+        Private ReadOnly _cfg As RalnoRo.WinForms.Base.Configuration
 
 #Region "Common Fields"
 
@@ -127,7 +127,7 @@ Namespace SalesOrderTransferLineImport.Details
             Public Shared Property ErrorMessage As GridColumn
             Public Shared Property EditSalesOrderTransferLineImportButton As GridColumn
         End Structure
-        Public Sub New(configuration As Base.Configuration)
+        Public Sub New(configuration As RalnoRo.WinForms.Base.Configuration)
             _cfg = configuration
 
             HeaderPanelTitleLabel = New WinForms.Controls.Labels.Label() With {

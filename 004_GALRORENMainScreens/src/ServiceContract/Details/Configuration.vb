@@ -410,7 +410,7 @@ Namespace ServiceContract.Details
                         _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                     Case "ServiceContract_CheckIn"
-                        _businessLogic.ServiceContract_CheckIn_RefreshControlPermissions()
+                        _businessLogic.ServiceContract_CheckIn_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                     Case "ServiceContractModel"
                         If IsContentShowing Then _businessLogic.RefreshGrids_ServiceContractModelTab(Nothing, Nothing)
@@ -419,7 +419,7 @@ Namespace ServiceContract.Details
                         ' method. The Finally block still reports the error.
                         If IsAbortAndClose Then Exit Sub
 
-                        _businessLogic.ServiceContractModel_RefreshControlPermissions()
+                        _businessLogic.ServiceContractModel_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                     Case "ModelGroup"
                         IsScreenTabFilterRefreshInProgress = True
@@ -432,7 +432,7 @@ Namespace ServiceContract.Details
 
                         If IsAbortAndClose Then Exit Sub
 
-                        _businessLogic.ModelGroup_RefreshControlPermissions()
+                        _businessLogic.ModelGroup_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                         ' Set only after the grids load without an abort, so a failed pass reloads
                         ' the filters next time.
                         ModelGroupTab_IsInitialised = True
@@ -446,7 +446,7 @@ Namespace ServiceContract.Details
 
                         If IsAbortAndClose Then Exit Sub
 
-                        _businessLogic.ModelGroupItem_RefreshControlPermissions()
+                        _businessLogic.ModelGroupItem_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                         ModelGroupItemTab_IsInitialised = True
 
                     Case "ServiceItem"
@@ -473,7 +473,7 @@ Namespace ServiceContract.Details
 
                         If IsAbortAndClose Then Exit Sub
 
-                        _businessLogic.ServiceItem_RefreshControlPermissions()
+                        _businessLogic.ServiceItem_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
                         ServiceItemTab_IsInitialised = True
 
                     Case "ServiceContractItem"
@@ -492,7 +492,7 @@ Namespace ServiceContract.Details
 
                         If IsAbortAndClose Then Exit Sub
 
-                        _businessLogic.ServiceContractFile_RefreshControlPermissions()
+                        _businessLogic.ServiceContractFile_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                 End Select
 

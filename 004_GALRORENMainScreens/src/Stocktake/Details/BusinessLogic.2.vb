@@ -57,7 +57,7 @@ Partial Public Class BusinessLogic
 				' Every permission is reset before the state rules run, so a restriction from an
 				' earlier status does not linger after the status changes.
 				.StocktakeStockLocationGrid.ControlPermissions.ResetState()
-				With Fields.StocktakeStockLocationGrid_Columns
+				With New Fields.StocktakeStockLocationGrid_Columns
 					.DeleteButton.ControlPermissions.ResetState()
 					.StockLocationID.ControlPermissions.ResetState()
 
@@ -115,7 +115,7 @@ Partial Public Class BusinessLogic
 				Dim screenState = GetState()
 
 				.StocktakeStockLocation_StockCageGrid.ControlPermissions.ResetState()
-				with Fields.StocktakeStockLocation_StockCageGrid_Columns
+				with New Fields.StocktakeStockLocation_StockCageGrid_Columns
 					
 					.DeleteButton.ControlPermissions.ResetState()
 					' Menu items are addressed by position, so reordering the dropdown menu
@@ -223,7 +223,7 @@ Partial Public Class BusinessLogic
 				Dim screenState = GetState()
 
 				.StocktakeAssetGrid.ControlPermissions.ResetState()
-				With Fields.StocktakeAssetGrid_Columns
+				With New Fields.StocktakeAssetGrid_Columns
 
 
 					.GridDropdownButton.DropDownButtonMenuItems(3).ControlPermissions.ResetState()

@@ -90,7 +90,7 @@ Namespace Stocktake.Details
 						' is.
 						_cfg.DataBinder.Refresh_StocktakeStockLocationGrid()
 						If .StocktakeStockLocationGrid.HasError Then
-							Helpers.MessageBoxHelper.ShowOK(.StocktakeStockLocationGrid.SaveErrorMessage, False)
+							RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(.StocktakeStockLocationGrid.SaveErrorMessage, False)
 						End If
 					End If
 				End If
@@ -129,7 +129,7 @@ Namespace Stocktake.Details
 					If saveMain Then
 						_cfg.DataBinder.Refresh_StocktakeStockLocation_StockCageGrid()
 						If .StocktakeStockLocation_StockCageGrid.HasError Then
-							Helpers.MessageBoxHelper.ShowOK(.StocktakeStockLocation_StockCageGrid.SaveErrorMessage, False)
+							RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(.StocktakeStockLocation_StockCageGrid.SaveErrorMessage, False)
 						End If
 					End If
 				End If
@@ -168,7 +168,7 @@ Namespace Stocktake.Details
 					If saveMain Then
 						_cfg.DataBinder.Refresh_StocktakeStockLocation_DispatchPalletGrid()
 						If .StocktakeStockLocation_DispatchPalletGrid.HasError Then
-							Helpers.MessageBoxHelper.ShowOK(.StocktakeStockLocation_DispatchPalletGrid.SaveErrorMessage, False)
+							RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(.StocktakeStockLocation_DispatchPalletGrid.SaveErrorMessage, False)
 						End If
 					End If
 				End If
@@ -271,14 +271,14 @@ Namespace Stocktake.Details
 				' Counts only appear once the record has an ID. A null count gives an empty pair
 				' of brackets, for example "Movements ()", because & turns Nothing into "".
 				If .StocktakeID IsNot Nothing Then
-					.Tabs.SetCaption("StocktakeAssetAudit", "Audit Assets (" & CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.STOCKTAKEASSETAUDITCOUNT, True) & ")")
-					.Tabs.SetCaption("StocktakeStockLocation", "Warehouse Stock Locations (" & CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.STOCKTAKESTOCKLOCATIONCOUNT, True) & ")")
-					.Tabs.SetCaption("StocktakeStockLocation_StockCage", "Stock Cages (" & CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.STOCKTAKESTOCKLOCATIONCOUNT, True) & ")")
-					.Tabs.SetCaption("StocktakeStockLocation_DispatchPallet", "Dispatch Pallets (" & CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.STOCKTAKESTOCKLOCATIONCOUNT, True) & ")")
-					.Tabs.SetCaption("StocktakeItem", "Stocktake Items (" & CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.TOTALSTOCKTAKEITEMCOUNT, True) & ")")
-					.Tabs.SetCaption("StocktakeAsset", "Stocktake Assets (" & CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.TOTALSTOCKTAKEASSETCOUNT, True) & ")")
-					.Tabs.SetCaption("Movement", "Asset Movements (" & CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.MOVEMENTCOUNT, True) & ")")
-					.Tabs.SetCaption("StockLocationMovement", "Movements (" & CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.STOCKLOCATIONMOVEMENTCOUNT, True) & ")")
+					.Tabs.SetCaption("StocktakeAssetAudit", "Audit Assets (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.STOCKTAKEASSETAUDITCOUNT, True) & ")")
+					.Tabs.SetCaption("StocktakeStockLocation", "Warehouse Stock Locations (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.STOCKTAKESTOCKLOCATIONCOUNT, True) & ")")
+					.Tabs.SetCaption("StocktakeStockLocation_StockCage", "Stock Cages (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.STOCKTAKESTOCKLOCATIONCOUNT, True) & ")")
+					.Tabs.SetCaption("StocktakeStockLocation_DispatchPallet", "Dispatch Pallets (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.STOCKTAKESTOCKLOCATIONCOUNT, True) & ")")
+					.Tabs.SetCaption("StocktakeItem", "Stocktake Items (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.TOTALSTOCKTAKEITEMCOUNT, True) & ")")
+					.Tabs.SetCaption("StocktakeAsset", "Stocktake Assets (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.TOTALSTOCKTAKEASSETCOUNT, True) & ")")
+					.Tabs.SetCaption("Movement", "Asset Movements (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.MOVEMENTCOUNT, True) & ")")
+					.Tabs.SetCaption("StockLocationMovement", "Movements (" & SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Common.DAL.Silos.StockTake.Fields.STOCKLOCATIONMOVEMENTCOUNT, True) & ")")
 				Else
 					.Tabs.SetCaption("StocktakeAssetAudit", "Audit Assets")
 					.Tabs.SetCaption("StocktakeStockLocation", "Warehouse Stock Locations")
@@ -296,7 +296,7 @@ Namespace Stocktake.Details
 
 			With _cfg.Fields
 				Dim isSuccess = True
-				Dim pr As Framework.ProcResult
+				Dim pr As GALROREN.Common.DAL.Framework.ProcResult
 
 				' If the totals calculation fails, the error is shown, the screen still refreshes
 				' and the result is False.
@@ -307,7 +307,7 @@ Namespace Stocktake.Details
 					' Only failures that are not validation failures are logged. Validation
 					' failures only show the message.
 					If pr.IsNotValidation Then MainForm.LogScreenProcResultError(pr)
-					Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
+					RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
 				End If
 
 
@@ -324,7 +324,7 @@ Namespace Stocktake.Details
 		Friend Function Stocktake_Cancel() As Boolean
 			With _cfg.Fields
 				Dim isSuccess = True
-				Dim pr As Framework.ProcResult
+				Dim pr As GALROREN.Common.DAL.Framework.ProcResult
 
 				' Totals are recalculated even if the cancel fails. Each failure shows its own
 				' message, and the result is False if either call fails.
@@ -333,7 +333,7 @@ Namespace Stocktake.Details
 					''  Flag error as OK has been pressed bypassing initial validation
 					isSuccess = False
 					If pr.IsNotValidation Then MainForm.LogScreenProcResultError(pr)
-					Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
+					RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
 				End If
 
 				pr = DataLayer.Stocktake_CalcTotals.Execute(.StocktakeID, False, Nothing)
@@ -341,7 +341,7 @@ Namespace Stocktake.Details
 					''  Flag error as OK has been pressed bypassing initial validation
 					isSuccess = False
 					If pr.IsNotValidation Then MainForm.LogScreenProcResultError(pr)
-					Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
+					RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
 				End If
 				_cfg.Refresh()
 
@@ -355,10 +355,10 @@ Namespace Stocktake.Details
 				Dim text As String = "Are you sure you want to complete this Stocktake?"
 				' The text is never empty, so the prompt is always shown. Answering No returns
 				' False before any data layer call.
-				If Not String.IsNullOrEmpty(text) AndAlso Helpers.MessageBoxHelper.ShowYesNo(text, False) = DialogResult.No Then Return False
+				If Not String.IsNullOrEmpty(text) AndAlso RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowYesNo(text, False) = DialogResult.No Then Return False
 
 				Dim isSuccess = True
-				Dim pr As Framework.ProcResult
+				Dim pr As GALROREN.Common.DAL.Framework.ProcResult
 
 				' If completing fails, this returns False at once and totals are not recalculated.
 				' Cancel and undo-cancel still recalculate after a failure.
@@ -367,7 +367,7 @@ Namespace Stocktake.Details
 					''  Flag error as OK has been pressed bypassing initial validation
 					isSuccess = False
 					If pr.IsNotValidation Then MainForm.LogScreenProcResultError(pr)
-					Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
+					RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
 					_cfg.Refresh()
 
 					Return False
@@ -377,7 +377,7 @@ Namespace Stocktake.Details
 					''  Flag error as OK has been pressed bypassing initial validation
 					isSuccess = False
 					If pr.IsNotValidation Then MainForm.LogScreenProcResultError(pr)
-					Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
+					RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
 				End If
 				_cfg.Refresh()
 
@@ -388,7 +388,7 @@ Namespace Stocktake.Details
 		Friend Function Stocktake_UndoCancel() As Boolean
 			With _cfg.Fields
 				Dim isSuccess = True
-				Dim pr As Framework.ProcResult
+				Dim pr As GALROREN.Common.DAL.Framework.ProcResult
 
 				' Undo-cancel calls the same cancel procedure with True. Stocktake_Cancel passes
 				' False.
@@ -397,14 +397,14 @@ Namespace Stocktake.Details
 					''  Flag error as OK has been pressed bypassing initial validation
 					isSuccess = False
 					If pr.IsNotValidation Then MainForm.LogScreenProcResultError(pr)
-					Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
+					RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
 				End If
 				pr = DataLayer.Stocktake_CalcTotals.Execute(.StocktakeID, False, Nothing)
 				If Not pr.Success Then
 					''  Flag error as OK has been pressed bypassing initial validation
 					isSuccess = False
 					If pr.IsNotValidation Then MainForm.LogScreenProcResultError(pr)
-					Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
+					RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(pr.UserErrorMessage(Nothing, Nothing), False)
 				End If
 				_cfg.Refresh()
 

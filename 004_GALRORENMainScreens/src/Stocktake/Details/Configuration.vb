@@ -361,7 +361,7 @@ Namespace Stocktake.Details
         If IsInitialised = False Then
 
           If SpawnParameters.IsStocktakeAssetAuditTab = True Then
-            Fields.Tabs.SelectTab(TABS.StocktakeAssetAudit)
+            Fields.Tabs.SelectTab(TAB_STOCKTAKEASSETAUDIT)
           End If
 
         End If
@@ -369,7 +369,7 @@ Namespace Stocktake.Details
         If IsInitialised = False Then
 
           If SpawnParameters.IsStocktakeItemTab = True Then
-            Fields.Tabs.SelectTab(TABS.StocktakeItem)
+            Fields.Tabs.SelectTab(TAB_STOCKTAKEITEM)
 
             IsScreenTabFilterRefreshInProgress = True
             If SpawnParameters.StocktakeItem_StocktakeStockLocationID.HasValue Then
@@ -384,7 +384,7 @@ Namespace Stocktake.Details
         If IsInitialised = False Then
 
           If SpawnParameters.IsStocktakeAssetTab = True Then
-            Fields.Tabs.SelectTab(TABS.StocktakeAsset)
+            Fields.Tabs.SelectTab(TAB_STOCKTAKEASSET)
 
             IsScreenTabFilterRefreshInProgress = True
             If SpawnParameters.StocktakeAsset_StocktakeStockLocationID.HasValue Then
@@ -408,7 +408,7 @@ Namespace Stocktake.Details
 
             _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
-          Case TABS.StocktakeAssetAudit
+          Case TAB_STOCKTAKEASSETAUDIT
 
             If IsContentShowing Then
               _businessLogic.RefreshGrids_StocktakeAssetAuditTab(Nothing, Nothing)
@@ -418,7 +418,7 @@ Namespace Stocktake.Details
               Exit Sub
             End If
 
-          Case TABS.StocktakeStockLocation
+          Case TAB_STOCKTAKESTOCKLOCATION
 
             If IsContentShowing Then
               _businessLogic.RefreshGrids_StocktakeStockLocationTab(Nothing, Nothing)
@@ -428,12 +428,12 @@ Namespace Stocktake.Details
               Exit Sub
             End If
 
-            _businessLogic.StocktakeStockLocation_RefreshControlPermissions()
+            _businessLogic.StocktakeStockLocation_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             '-------------------------------------------------------------------------
             ' Get StocktakeStockLocation Third Level Tab StocktakeStockLocation_StockCage Data
             '-------------------------------------------------------------------------
-          Case TABS.StocktakeStockLocation_StockCage
+          Case TAB_STOCKTAKESTOCKLOCATION_STOCKCAGE
 
             If IsContentShowing Then
               _businessLogic.RefreshGrids_StocktakeStockLocation_StockCageTab(Nothing, Nothing)
@@ -443,12 +443,12 @@ Namespace Stocktake.Details
               Exit Sub
             End If
 
-            _businessLogic.StocktakeStockLocation_StockCage_RefreshControlPermissions()
+            _businessLogic.StocktakeStockLocation_StockCage_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
             '-------------------------------------------------------------------------
             ' Get StocktakeStockLocation Third Level Tab StocktakeStockLocation_DispatchPallet Data
             '-------------------------------------------------------------------------
-          Case TABS.StocktakeStockLocation_DispatchPallet
+          Case TAB_STOCKTAKESTOCKLOCATION_DISPATCHPALLET
 
             If IsContentShowing Then
               _businessLogic.RefreshGrids_StocktakeStockLocation_DispatchPalletTab(Nothing, Nothing)
@@ -458,9 +458,9 @@ Namespace Stocktake.Details
               Exit Sub
             End If
 
-            _businessLogic.StocktakeStockLocation_DispatchPallet_RefreshControlPermissions()
+            _businessLogic.StocktakeStockLocation_DispatchPallet_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
-          Case TABS.StocktakeItem
+          Case TAB_STOCKTAKEITEM
 
             IsScreenTabFilterRefreshInProgress = True
 
@@ -486,7 +486,7 @@ Namespace Stocktake.Details
 
             StocktakeItemTab_IsInitialised = True
 
-          Case TABS.StocktakeAsset
+          Case TAB_STOCKTAKEASSET
 
             IsScreenTabFilterRefreshInProgress = True
 
@@ -512,7 +512,7 @@ Namespace Stocktake.Details
 
             StocktakeAssetTab_IsInitialised = True
 
-          Case TABS.Movement
+          Case TAB_MOVEMENT
 
             IsScreenTabFilterRefreshInProgress = True
 
@@ -538,7 +538,7 @@ Namespace Stocktake.Details
 
             MovementTab_IsInitialised = True
 
-          Case TABS.StockLocationMovement
+          Case TAB_STOCKLOCATIONMOVEMENT
 
             IsScreenTabFilterRefreshInProgress = True
 

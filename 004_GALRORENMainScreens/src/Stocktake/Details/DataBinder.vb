@@ -86,10 +86,10 @@ Namespace Stocktake.Details
 
 					' The tab filter lists are all queried by StocktakeID, so a header row without
 					' it stops the screen here.
-					If stockTakeCacheItem.Data.Rows(0).Field(Of Integer?)(StockTake.Fields.STOCKTAKEID) Is Nothing Then Throw New ScreenDataException(String.Format("{0} filtering results for 'StocktakeItem_StocktakeStockLocationIDFilterComboBox': 'StocktakeID' is NULL", "An error occurred while"), False, True, Nothing, stockTakeCacheItem.ParameterText)
-					If stockTakeCacheItem.Data.Rows(0).Field(Of Integer?)(StockTake.Fields.STOCKTAKEID) Is Nothing Then Throw New ScreenDataException(String.Format("{0} filtering results for 'StocktakeAsset_StocktakeStockLocationIDFilterComboBox': 'StocktakeID' is NULL", "An error occurred while"), False, True, Nothing, stockTakeCacheItem.ParameterText)
-					If stockTakeCacheItem.Data.Rows(0).Field(Of Integer?)(StockTake.Fields.STOCKTAKEID) Is Nothing Then Throw New ScreenDataException(String.Format("{0} filtering results for 'Movement_StocktakeStockLocationIDFilterComboBox': 'StocktakeID' is NULL", "An error occurred while"), False, True, Nothing, stockTakeCacheItem.ParameterText)
-					If stockTakeCacheItem.Data.Rows(0).Field(Of Integer?)(StockTake.Fields.STOCKTAKEID) Is Nothing Then Throw New ScreenDataException(String.Format("{0} filtering results for 'StockLocationMovement_StocktakeStockLocationIDFilterComboBox': 'StocktakeID' is NULL", "An error occurred while"), False, True, Nothing, stockTakeCacheItem.ParameterText)
+					If stockTakeCacheItem.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEID) Is Nothing Then Throw New ScreenDataException(String.Format("{0} filtering results for 'StocktakeItem_StocktakeStockLocationIDFilterComboBox': 'StocktakeID' is NULL", "An error occurred while"), False, True, Nothing, stockTakeCacheItem.ParameterText)
+					If stockTakeCacheItem.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEID) Is Nothing Then Throw New ScreenDataException(String.Format("{0} filtering results for 'StocktakeAsset_StocktakeStockLocationIDFilterComboBox': 'StocktakeID' is NULL", "An error occurred while"), False, True, Nothing, stockTakeCacheItem.ParameterText)
+					If stockTakeCacheItem.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEID) Is Nothing Then Throw New ScreenDataException(String.Format("{0} filtering results for 'Movement_StocktakeStockLocationIDFilterComboBox': 'StocktakeID' is NULL", "An error occurred while"), False, True, Nothing, stockTakeCacheItem.ParameterText)
+					If stockTakeCacheItem.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEID) Is Nothing Then Throw New ScreenDataException(String.Format("{0} filtering results for 'StockLocationMovement_StocktakeStockLocationIDFilterComboBox': 'StocktakeID' is NULL", "An error occurred while"), False, True, Nothing, stockTakeCacheItem.ParameterText)
 
 					SCREENDATA.CacheItem = stockTakeCacheItem
 				Else
@@ -182,19 +182,19 @@ Namespace Stocktake.Details
 				' Each header read is guarded because SCREENDATA.CacheItem is Nothing when there
 				' is no stocktake. A new stocktake keeps the cleared values.
 				If .StocktakeID Is Nothing = False Then
-					.HasNoStocktakeAssetAudit = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.HASNOSTOCKTAKEASSETAUDIT, True)
+					.HasNoStocktakeAssetAudit = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.HASNOSTOCKTAKEASSETAUDIT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.HasNoStocktakeAssetAuditImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.HASNOSTOCKTAKEASSETAUDITIMPORT, True)
+					.HasNoStocktakeAssetAuditImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.HASNOSTOCKTAKEASSETAUDITIMPORT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.HasStocktakeAssetAudit = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.HASSTOCKTAKEASSETAUDIT, True)
+					.HasStocktakeAssetAudit = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.HASSTOCKTAKEASSETAUDIT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.HasStocktakeAssetAuditImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.HASSTOCKTAKEASSETAUDITIMPORT, True)
+					.HasStocktakeAssetAuditImport = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.HASSTOCKTAKEASSETAUDITIMPORT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.IsCancelled = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISCANCELLED, True)
+					.IsCancelled = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISCANCELLED, True)
 				End If
 				' On first load of a new stocktake, neither cancelled nor not-cancelled is true
 				' until the record exists.
@@ -202,49 +202,49 @@ Namespace Stocktake.Details
 					.IsCancelled = False
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.IsComplete = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISCOMPLETE, True)
+					.IsComplete = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISCOMPLETE, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.IsDispatchPalletAssetWithReSort = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISDISPATCHPALLETASSETWITHRESORT, True)
+					.IsDispatchPalletAssetWithReSort = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISDISPATCHPALLETASSETWITHRESORT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.IsNotCancelled = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISNOTCANCELLED, True)
+					.IsNotCancelled = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISNOTCANCELLED, True)
 				End If
 				If .StocktakeID Is Nothing AndAlso _cfg.IsInitialised = False Then
 					.IsNotCancelled = False
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.IsStockCageAssetWithoutReSort = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISSTOCKCAGEASSETWITHOUTRESORT, True)
+					.IsStockCageAssetWithoutReSort = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISSTOCKCAGEASSETWITHOUTRESORT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.MovementCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.MOVEMENTCOUNT, True)
+					.MovementCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.MOVEMENTCOUNT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.StockLocationMovementCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.STOCKLOCATIONMOVEMENTCOUNT, True)
+					.StockLocationMovementCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKLOCATIONMOVEMENTCOUNT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.StocktakeFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.STOCKTAKEFULLNAME, True)
+					.StocktakeFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEFULLNAME, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.StocktakeStockLocationCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.STOCKTAKESTOCKLOCATIONCOUNT, True)
+					.StocktakeStockLocationCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKESTOCKLOCATIONCOUNT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.TotalStocktakeAssetCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.TOTALSTOCKTAKEASSETCOUNT, True)
+					.TotalStocktakeAssetCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.TOTALSTOCKTAKEASSETCOUNT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.TotalStocktakeItemCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.TOTALSTOCKTAKEITEMCOUNT, True)
+					.TotalStocktakeItemCount = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.TOTALSTOCKTAKEITEMCOUNT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.TrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.TRAFFICLIGHTID, True)
+					.TrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.TRAFFICLIGHTID, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.AllExpectedPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(StockTake.Fields.ALLEXPECTEDPERCENT, True)
+					.AllExpectedPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(GALROREN.Common.DAL.Silos.StockTake.Fields.ALLEXPECTEDPERCENT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.AllExpectedTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.ALLEXPECTEDTEXT, True)
+					.AllExpectedTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.ALLEXPECTEDTEXT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.AllUnexpectedCountTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.ALLUNEXPECTEDCOUNT, True)
+					.AllUnexpectedCountTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.ALLUNEXPECTEDCOUNT, True)
 				End If
 				' The client list depends on whether the stocktake is new, which is passed as the
 				' second argument. Each lookup list is bound before its selection is set from the
@@ -254,16 +254,16 @@ Namespace Stocktake.Details
 				If SCREENDATA.ConsignmentClientIDComboBox_CACHEITEM.Success = False Then Throw New ScreenDataException(SCREENDATA.ConsignmentClientIDComboBox_CACHEITEM)
 				.ConsignmentClientIDComboBox.Initialize(SCREENDATA.ConsignmentClientIDComboBox_CACHEITEM.Data, Client_SimpleList.Fields.CLIENTID, Client_SimpleList.Fields.CLIENTNAME)
 				If .StocktakeID Is Nothing = False Then
-					.ConsignmentClientIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.CONSIGNMENTCLIENTID, True)
+					.ConsignmentClientIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.CONSIGNMENTCLIENTID, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.ExpectedInDifferentHUPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(StockTake.Fields.EXPECTEDINDIFFERENTHUPERCENT, True)
+					.ExpectedInDifferentHUPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(GALROREN.Common.DAL.Silos.StockTake.Fields.EXPECTEDINDIFFERENTHUPERCENT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.ExpectedInDifferentHUTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.EXPECTEDINDIFFERENTHUTEXT, True)
+					.ExpectedInDifferentHUTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.EXPECTEDINDIFFERENTHUTEXT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.ExpectedInUnexpectedHUCountTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.EXPECTEDINUNEXPECTEDHUCOUNT, True)
+					.ExpectedInUnexpectedHUCountTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.EXPECTEDINUNEXPECTEDHUCOUNT, True)
 				End If
 				' Every location is listed. The chosen location later scopes the stock location
 				' choices in the location grid.
@@ -271,73 +271,73 @@ Namespace Stocktake.Details
 				If SCREENDATA.LocationIDComboBox_CACHEITEM.Success = False Then Throw New ScreenDataException(SCREENDATA.LocationIDComboBox_CACHEITEM)
 				.LocationIDComboBox.Initialize(SCREENDATA.LocationIDComboBox_CACHEITEM.Data, Location.Fields.LOCATIONID, Location.Fields.LOCATIONNAME)
 				If .StocktakeID Is Nothing = False Then
-					.LocationIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.LOCATIONID, True)
+					.LocationIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.LOCATIONID, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.MissingFromUnexpectedHUCountTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.MISSINGFROMUNEXPECTEDHUCOUNT, True)
+					.MissingFromUnexpectedHUCountTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.MISSINGFROMUNEXPECTEDHUCOUNT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.MissingInMissingHUPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(StockTake.Fields.MISSINGINMISSINGHUPERCENT, True)
+					.MissingInMissingHUPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(GALROREN.Common.DAL.Silos.StockTake.Fields.MISSINGINMISSINGHUPERCENT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.MissingInMissingHUTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.MISSINGINMISSINGHUTEXT, True)
+					.MissingInMissingHUTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.MISSINGINMISSINGHUTEXT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.MissingPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(StockTake.Fields.MISSINGPERCENT, True)
+					.MissingPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(GALROREN.Common.DAL.Silos.StockTake.Fields.MISSINGPERCENT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.MissingTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.MISSINGTEXT, True)
+					.MissingTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.MISSINGTEXT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.PendingInPendingHUPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(StockTake.Fields.PENDINGINPENDINGHUPERCENT, True)
+					.PendingInPendingHUPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(GALROREN.Common.DAL.Silos.StockTake.Fields.PENDINGINPENDINGHUPERCENT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.PendingInPendingHUTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.PENDINGINPENDINGHUTEXT, True)
+					.PendingInPendingHUTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.PENDINGINPENDINGHUTEXT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.PendingInUnexpectedHUCountTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.PENDINGINUNEXPECTEDHUCOUNT, True)
+					.PendingInUnexpectedHUCountTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.PENDINGINUNEXPECTEDHUCOUNT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.PendingPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(StockTake.Fields.PENDINGPERCENT, True)
+					.PendingPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(GALROREN.Common.DAL.Silos.StockTake.Fields.PENDINGPERCENT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.PendingTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.PENDINGTEXT, True)
+					.PendingTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.PENDINGTEXT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.StocktakeDateTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Date?)(StockTake.Fields.STOCKTAKEDATE, True)
+					.StocktakeDateTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Date?)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEDATE, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.StocktakeRefTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.STOCKTAKEREF, True)
+					.StocktakeRefTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEREF, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.StocktakeStatusNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.STOCKTAKESTATUSNAME, True)
+					.StocktakeStatusNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKESTATUSNAME, True)
 				End If
 				SCREENDATA.StockTakeTypeIDComboBox_CACHEITEM = APSV.DataLayer.StocktakeType.Get()
 				If SCREENDATA.StockTakeTypeIDComboBox_CACHEITEM.Success = False Then Throw New ScreenDataException(SCREENDATA.StockTakeTypeIDComboBox_CACHEITEM)
 				.StockTakeTypeIDComboBox.Initialize(SCREENDATA.StockTakeTypeIDComboBox_CACHEITEM.Data, StocktakeType.Fields.STOCKTAKETYPEID, StocktakeType.Fields.STOCKTAKETYPENAME)
 				If .StocktakeID Is Nothing = False Then
-					.StockTakeTypeIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(StockTake.Fields.STOCKTAKETYPEID, True)
+					.StockTakeTypeIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKETYPEID, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.FoundInAssetAuditPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(StockTake.Fields.FOUNDINASSETAUDITPERCENT, True)
+					.FoundInAssetAuditPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(GALROREN.Common.DAL.Silos.StockTake.Fields.FOUNDINASSETAUDITPERCENT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.FoundInAssetAuditTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.FOUNDINASSETAUDITTEXT, True)
+					.FoundInAssetAuditTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.FOUNDINASSETAUDITTEXT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.MissingFromAssetAuditPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(StockTake.Fields.MISSINGFROMASSETAUDITPERCENT, True)
+					.MissingFromAssetAuditPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(GALROREN.Common.DAL.Silos.StockTake.Fields.MISSINGFROMASSETAUDITPERCENT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.MissingFromAssetAuditTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.MISSINGFROMASSETAUDITTEXT, True)
+					.MissingFromAssetAuditTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.MISSINGFROMASSETAUDITTEXT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.PendingInAssetAuditPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(StockTake.Fields.PENDINGINASSETAUDITPERCENT, True)
+					.PendingInAssetAuditPercentTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of Decimal?)(GALROREN.Common.DAL.Silos.StockTake.Fields.PENDINGINASSETAUDITPERCENT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.PendingInAssetAuditTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.PENDINGINASSETAUDITTEXT, True)
+					.PendingInAssetAuditTextTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.PENDINGINASSETAUDITTEXT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.IsAssetAudit = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISASSETAUDIT, True)
+					.IsAssetAudit = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISASSETAUDIT, True)
 				End If
 				' For a new stocktake, the asset-audit flags come from the chosen stocktake type
 				' rather than the header, and only once a type is selected. Otherwise they stay as
@@ -348,7 +348,7 @@ Namespace Stocktake.Details
 					.IsAssetAudit = APSV.DataLayer.StocktakeType.Get(.StockTakeTypeIDComboBox.SelectedValue).GetSingleValue(Of Boolean)(StocktakeType.Fields.ISASSETAUDIT, True)
 				End If
 				If .StocktakeID Is Nothing = False Then
-					.IsNotAssetAudit = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISNOTASSETAUDIT, True)
+					.IsNotAssetAudit = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISNOTASSETAUDIT, True)
 				End If
 				If .StocktakeID Is Nothing AndAlso
 						.StockTakeTypeIDComboBox.SelectedValue Is Nothing = False Then

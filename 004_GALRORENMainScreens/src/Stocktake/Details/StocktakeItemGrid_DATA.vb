@@ -48,6 +48,13 @@ Namespace Stocktake.Details
       Return True
     End Function
 
+    ''' <summary>
+    ''' Drops the cached grid data, so the next refresh reloads it from the database.
+    ''' </summary>
+    Public Sub ClearAllCacheItems()
+      CacheItem = Nothing
+    End Sub
+
 #End Region 'Functions
 
   End Module

@@ -24,7 +24,7 @@ Namespace Stocktake.List
                 If LocationID_CACHEITEM Is Nothing Then Return False
 
                 ' An expiry equal to the current time counts as expired.
-                If (GALROREN.Common.Helpers.APSV.DataLayer.Location.CacheExists(LocationID_CACHEITEM.CacheItemID, False) = False) OrElse
+                If (GALROREN.Common.Helpers.APSV.DataLayer.Location.CacheExists(LocationID_CACHEITEM.CacheItemID) = False) OrElse
                    (LocationID_CACHEITEM.ExpiryDateTime <= DateTime.Now) Then
 
                     ' Clearing the item makes the next call fail at the Nothing check without
@@ -46,7 +46,7 @@ Namespace Stocktake.List
                 If StocktakeTypeID_CACHEITEM Is Nothing Then Return False
 
                 ' Each filter checks its own data layer's cache, not the Location one.
-                If (GALROREN.Common.Helpers.APSV.DataLayer.StocktakeType.CacheExists(StocktakeTypeID_CACHEITEM.CacheItemID, False) = False) OrElse
+                If (GALROREN.Common.Helpers.APSV.DataLayer.StocktakeType.CacheExists(StocktakeTypeID_CACHEITEM.CacheItemID) = False) OrElse
                    (StocktakeTypeID_CACHEITEM.ExpiryDateTime <= DateTime.Now) Then
 
                     StocktakeTypeID_CACHEITEM = Nothing
@@ -68,7 +68,7 @@ Namespace Stocktake.List
                 ' set again.
                 If ConsignmentClientID_CACHEITEM Is Nothing Then Return False
 
-                If (GALROREN.Common.Helpers.APSV.DataLayer.Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID, False) = False) OrElse
+                If (GALROREN.Common.Helpers.APSV.DataLayer.Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) = False) OrElse
                    (ConsignmentClientID_CACHEITEM.ExpiryDateTime <= DateTime.Now) Then
 
                     ConsignmentClientID_CACHEITEM = Nothing
@@ -88,7 +88,7 @@ Namespace Stocktake.List
 
                 If StocktakeStatusID_CACHEITEM Is Nothing Then Return False
 
-                If (GALROREN.Common.Helpers.APSV.DataLayer.StocktakeStatus.CacheExists(StocktakeStatusID_CACHEITEM.CacheItemID, False) = False) OrElse
+                If (GALROREN.Common.Helpers.APSV.DataLayer.StocktakeStatus.CacheExists(StocktakeStatusID_CACHEITEM.CacheItemID) = False) OrElse
                    (StocktakeStatusID_CACHEITEM.ExpiryDateTime <= DateTime.Now) Then
 
                     StocktakeStatusID_CACHEITEM = Nothing

@@ -10,7 +10,7 @@ Namespace Stocktake.List
 
             ' A missing or expired cache clears the item, so later calls fail at the Nothing check
             ' without a lookup.
-            If GALROREN.Common.Helpers.APSV.DataLayer.Stocktake_List.CacheExists(CacheItem.CacheItemID, False) = False OrElse
+            If GALROREN.Common.Helpers.APSV.DataLayer.Stocktake_List.CacheExists(CacheItem.CacheItemID) = False OrElse
                (CacheItem.ExpiryDateTime <= DateTime.Now) Then
 
                 CacheItem = Nothing

@@ -185,30 +185,30 @@ _cfg.Fields.StocktakeAssetGrid.ControlPermissions.DependencyPermissionType = Win
           ' Every action needs a StocktakeAssetID on the row, and a row without one opens nothing.
           ' Edit-asset checks StocktakeAssetID but opens the screen for AssetID.
           If row(.StocktakeAssetGrid_Columns.StocktakeAssetID) IsNot Nothing Then
-            RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.Asset.Details.Configuration), New Screens.Asset.Details.SpawnParameters With {.AssetID = row(.StocktakeAssetGrid_Columns.AssetID)}, False)
+            RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.Asset.Details.Configuration), New Screens.Asset.Details.SpawnParameters With {.AssetID = row(Fields.StocktakeAssetGrid_Columns.AssetID)}, False)
           End If
         Case "STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGEBUTTON"
           If row(.StocktakeAssetGrid_Columns.StocktakeAssetID) IsNot Nothing Then
             ' The two flag columns pick the stock-cage or the dispatch-pallet screen. When neither
             ' flag is true, no screen opens.
-            If row(.StocktakeAssetGrid_Columns.IsNotDispatchPallet) Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_StockCage.Details.Configuration), New Screens.StockLocation_StockCage.Details.SpawnParameters With {.StockLocationID = CType(row(.StocktakeAssetGrid_Columns.StockLocationID), System.Nullable(Of Integer))}, False)
-            If row(.StocktakeAssetGrid_Columns.IsDispatchPallet) Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_DispatchPallet.Details.Configuration), New Screens.StockLocation_DispatchPallet.Details.SpawnParameters With {.StockLocationID = CType(row(.StocktakeAssetGrid_Columns.StockLocationID), System.Nullable(Of Integer))}, False)
+            If row(Fields.StocktakeAssetGrid_Columns.IsNotDispatchPallet) Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_StockCage.Details.Configuration), New Screens.StockLocation_StockCage.Details.SpawnParameters With {.StockLocationID = CType(row(Fields.StocktakeAssetGrid_Columns.StockLocationID), System.Nullable(Of Integer))}, False)
+            If row(Fields.StocktakeAssetGrid_Columns.IsDispatchPallet) Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_DispatchPallet.Details.Configuration), New Screens.StockLocation_DispatchPallet.Details.SpawnParameters With {.StockLocationID = CType(row(Fields.StocktakeAssetGrid_Columns.StockLocationID), System.Nullable(Of Integer))}, False)
           End If
         Case "STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGE_EXPECTEDBUTTON"
           If row(.StocktakeAssetGrid_Columns.StocktakeAssetID) IsNot Nothing Then
-            If row(.StocktakeAssetGrid_Columns.IsNotExpectedInDispatchPallet) Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_StockCage.Details.Configuration), New Screens.StockLocation_StockCage.Details.SpawnParameters With {.StockLocationID = CType(row(.StocktakeAssetGrid_Columns.ExpectedStockLocationID), System.Nullable(Of Integer))}, False)
-            If row(.StocktakeAssetGrid_Columns.IsExpectedInDispatchPallet) Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_DispatchPallet.Details.Configuration), New Screens.StockLocation_DispatchPallet.Details.SpawnParameters With {.StockLocationID = CType(row(.StocktakeAssetGrid_Columns.ExpectedStockLocationID), System.Nullable(Of Integer))}, False)
+            If row(Fields.StocktakeAssetGrid_Columns.IsNotExpectedInDispatchPallet) Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_StockCage.Details.Configuration), New Screens.StockLocation_StockCage.Details.SpawnParameters With {.StockLocationID = CType(row(Fields.StocktakeAssetGrid_Columns.ExpectedStockLocationID), System.Nullable(Of Integer))}, False)
+            If row(Fields.StocktakeAssetGrid_Columns.IsExpectedInDispatchPallet) Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_DispatchPallet.Details.Configuration), New Screens.StockLocation_DispatchPallet.Details.SpawnParameters With {.StockLocationID = CType(row(Fields.StocktakeAssetGrid_Columns.ExpectedStockLocationID), System.Nullable(Of Integer))}, False)
           End If
         Case "STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGE_RESORTBUTTON"
           If row(.StocktakeAssetGrid_Columns.StocktakeAssetID) IsNot Nothing Then
-            If row(.StocktakeAssetGrid_Columns.IsNotReSortedToDispatchPallet)Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_StockCage.Details.Configuration), New Screens.StockLocation_StockCage.Details.SpawnParameters With {.StockLocationID = CType(row(.StocktakeAssetGrid_Columns.ReSortStockLocationID), System.Nullable(Of Integer))}, False)
-            If row(.StocktakeAssetGrid_Columns.IsReSortedToDispatchPallet) Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_DispatchPallet.Details.Configuration), New Screens.StockLocation_DispatchPallet.Details.SpawnParameters With {.StockLocationID = CType(row(.StocktakeAssetGrid_Columns.ReSortStockLocationID), System.Nullable(Of Integer))}, False)
+            If row(Fields.StocktakeAssetGrid_Columns.IsNotReSortedToDispatchPallet)Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_StockCage.Details.Configuration), New Screens.StockLocation_StockCage.Details.SpawnParameters With {.StockLocationID = CType(row(Fields.StocktakeAssetGrid_Columns.ReSortStockLocationID), System.Nullable(Of Integer))}, False)
+            If row(Fields.StocktakeAssetGrid_Columns.IsReSortedToDispatchPallet) Then RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_DispatchPallet.Details.Configuration), New Screens.StockLocation_DispatchPallet.Details.SpawnParameters With {.StockLocationID = CType(row(Fields.StocktakeAssetGrid_Columns.ReSortStockLocationID), System.Nullable(Of Integer))}, False)
           End If
         Case "STOCKTAKEASSETGRID_EDITSTOCKLOCATION_STOCKCAGE_TEMPBUTTON"
           If row(.StocktakeAssetGrid_Columns.StocktakeAssetID) IsNot Nothing Then
             ' The temporary location always opens in the stock-cage screen and has no
             ' dispatch-pallet branch.
-            RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_StockCage.Details.Configuration), New Screens.StockLocation_StockCage.Details.SpawnParameters With {.StockLocationID = CType(row(.StocktakeAssetGrid_Columns.TempStockLocationID), System.Nullable(Of Integer))}, False)
+            RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.StockLocation_StockCage.Details.Configuration), New Screens.StockLocation_StockCage.Details.SpawnParameters With {.StockLocationID = CType(row(Fields.StocktakeAssetGrid_Columns.TempStockLocationID), System.Nullable(Of Integer))}, False)
           End If
       End Select
     End With

@@ -97,23 +97,23 @@ Namespace StocktakeAsset.Details
                 '========================
 
                 If .StocktakeID IsNot Nothing Then
-                    .IsCancelled = ScreenData.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISCANCELLED)
+                    .IsCancelled = ScreenData.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISCANCELLED)
                 End If
 
                 If .StocktakeID IsNot Nothing Then
-                    .IsComplete = ScreenData.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISCOMPLETE)
+                    .IsComplete = ScreenData.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISCOMPLETE)
                 End If
 
                 If .StocktakeID IsNot Nothing Then
-                    .IsDispatchPalletAssetWithReSort = ScreenData.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISDISPATCHPALLETASSETWITHRESORT)
+                    .IsDispatchPalletAssetWithReSort = ScreenData.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISDISPATCHPALLETASSETWITHRESORT)
                 End If
 
                 If .StocktakeID IsNot Nothing Then
-                    .IsStockCageAssetWithoutReSort = ScreenData.CacheItem.GetSingleValue(Of Boolean)(StockTake.Fields.ISSTOCKCAGEASSETWITHOUTRESORT)
+                    .IsStockCageAssetWithoutReSort = ScreenData.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.StockTake.Fields.ISSTOCKCAGEASSETWITHOUTRESORT)
                 End If
 
                 If .StocktakeID IsNot Nothing Then
-                    .StocktakeFullName = ScreenData.CacheItem.GetSingleValue(Of String)(StockTake.Fields.STOCKTAKEFULLNAME)
+                    .StocktakeFullName = ScreenData.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEFULLNAME)
                 End If
 
                 '========================
@@ -140,7 +140,7 @@ Namespace StocktakeAsset.Details
             With _cfg.Fields
                 Try
                     If .StocktakeID IsNot Nothing Then
-                        StocktakeAssetGrid_DATA.CacheItem = DataLayer.StocktakeAsset_FullList.Get(IsCurrentUserFilter:=.IsCurrentUserFilterCheckBox.IsChecked, IsRecentFilter:=.IsRecentFilterCheckBox.IsChecked, NotStocktakeAssetID:=Nothing, StocktakeID:=.StocktakeID, StocktakeStockLocationID:=Nothing, StocktakeStockLocationName:=.StocktakeStockLocationNameFilterTextBox.Value)
+                        StocktakeAssetGrid_DATA.CacheItem = DataLayer.StocktakeAsset_FullList.Get(IsCurrentUser:=.IsCurrentUserFilterCheckBox.IsChecked, IsRecent:=.IsRecentFilterCheckBox.IsChecked, StocktakeID:=.StocktakeID, StocktakeStockLocationID:=Nothing, StocktakeStockLocationName:=.StocktakeStockLocationNameFilterTextBox.Value)
                         If Not StocktakeAssetGrid_DATA.CacheItem.Success Then
                             Throw New ScreenDataException(StocktakeAssetGrid_DATA.CacheItem)
                         End If

@@ -26,7 +26,7 @@ Namespace StocktakeAsset.Details
 		''' <summary>
 		''' Used only to pass to Tabs.UseCustomKeyHandlers at the end of the constructor.
 		''' </summary>
-		Private ReadOnly _cfg As Base.Configuration
+		Private ReadOnly _cfg As RalnoRo.WinForms.Base.Configuration
 
 		Property HeaderPanelTitleLabel As Label
 		Property HeaderPanelSubTitleLabel As Label
@@ -87,7 +87,7 @@ Namespace StocktakeAsset.Details
 		''' matters: hidden columns first, then the menu items that reference them, then the
 		''' drop-down column, then the Grid.
 		''' </summary>
-		Sub New(configuration As Base.Configuration)
+		Sub New(configuration As RalnoRo.WinForms.Base.Configuration)
 
 			_cfg = configuration
 

@@ -51,7 +51,7 @@ Public Class BusinessLogic
             _cfg.CustomMethodResult = _cfg.CustomMethods.Main_AddStockLocationButton_Click(sender, e)
 
             If (_cfg.CustomMethodResult.HasMessage) Then
-               Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
+               RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
             End If
          Catch ex As Exception
             MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\StocktakeAsset\StocktakeAsset.Editor\BusinessLogic.vb", "Main_AddStockLocationButton_Click")
@@ -70,7 +70,7 @@ Public Class BusinessLogic
             _cfg.CustomMethodResult = _cfg.CustomMethods.Main_AddPhotoButton_Click(sender, e)
 
             If (_cfg.CustomMethodResult.HasMessage) Then
-               Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
+               RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
             End If
          Catch ex As Exception
             MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\StocktakeAsset\StocktakeAsset.Editor\BusinessLogic.vb", "Main_AddPhotoButton_Click")
@@ -799,7 +799,7 @@ Public Class BusinessLogic
                 If (_cfg.CustomMethodResult.IsScreenDataException) Then
                     Throw New Structures.ScreenDataException(_cfg.CustomMethodResult)
                 ElseIf (_cfg.CustomMethodResult.HasMessage) Then
-                    Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
+                    RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
                 End If
             End With
         Catch ex As Structures.ScreenDataException
@@ -828,7 +828,7 @@ Public Class BusinessLogic
                     If (_cfg.CustomMethodResult.IsScreenDataException) Then
                         Throw New Structures.ScreenDataException(_cfg.CustomMethodResult)
                     ElseIf (_cfg.CustomMethodResult.HasMessage) Then
-                        Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
+                        RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
                     End If
 
                     .AssetSerialNoTextBox.ResetPrevText()
@@ -858,7 +858,7 @@ Public Class BusinessLogic
                     If (_cfg.CustomMethodResult.IsScreenDataException) Then
                         Throw New Structures.ScreenDataException(_cfg.CustomMethodResult)
                     ElseIf (_cfg.CustomMethodResult.HasMessage) Then
-                        Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
+                        RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
                     End If
 
                     .ReSortParentStockLocationNameTextBox.ResetPrevText()
@@ -1254,7 +1254,7 @@ Public Class BusinessLogic
                     _cfg.CustomMethodResult = _cfg.CustomMethods.Main_PostSave(sender, e, isSaved)
 
                     If (_cfg.CustomMethodResult.HasMessage) Then
-                        Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
+                        RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
                     End If
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\StocktakeAsset\StocktakeAsset.Editor\BusinessLogic.vb", "MainSaveButton_Click")

@@ -108,7 +108,7 @@ Namespace StocktakeAsset.Editor
     If .AssetSerialNoTextBox.Value IsNot Nothing Then
      Dim _tab As DataTable
 
-     Dim _res_search As Framework.CacheItem = Helpers.APSV.DataLayer.Asset_StockTakeSearch.Get(.StocktakeStockLocationID, .AssetSerialNoTextBox.Value, Nothing)
+     Dim _res_search As GALROREN.Common.DAL.Framework.CacheItem = Helpers.APSV.DataLayer.Asset_StockTakeSearch.Get(.StocktakeStockLocationID, .AssetSerialNoTextBox.Value, Nothing)
      If _res_search.Success = False Then
       Return New Common.Structures.CustomMethodError(_res_search)
      ElseIf _res_search.IsEmpty Then
@@ -143,7 +143,7 @@ Namespace StocktakeAsset.Editor
 
       ' The chosen asset must match exactly one of the rows already fetched. Zero or several
       ' matches give a single-row error.
-      _tab = Helpers.GeneralHelpers.Filter(_res_search.Data, Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ASSETID, .AssetID)
+      _tab = Helpers.GeneralHelpers.Filter(_res_search.Data, GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ASSETID, .AssetID)
       If Helpers.GeneralHelpers.IsSingleRow(_tab) Then 'Successfully filtered result - only one row that matches the selected AssetID.
        ' The jump skips the next assignment, so _tab stays as the one-row table filtered to the
        ' chosen AssetID and is not replaced by the full search result.
@@ -156,58 +156,58 @@ Namespace StocktakeAsset.Editor
      ' Reached only when the search returned exactly one row.
      _tab = _res_search.Data
 FillData:
-     .AssetID = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ASSETID)
-     .StocktakeItemStatusID = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.STOCKTAKEITEMSTATUSID)
-     .AssetStatusID = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ASSETSTATUSID)
-     .LocationID = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.LOCATIONID)
-     .AssetTypeID = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ASSETTYPEID)
-     .AssetTypeNameTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ASSETTYPENAME)
-     .AssetStatusNameTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ASSETSTATUSNAME)
-     .ModelGroupNameTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.MODELGROUPNAME)
-     .CriticalFailureCategoryNameTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.CRITICALFAILURECATEGORYNAME)
-     .BadgeClientIDComboBox.SelectedValue = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.BADGECLIENTID)
-     .ConsignmentClientID = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.CONSIGNMENTCLIENTID)
-     .ConsignmentClientNameTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.CONSIGNMENTCLIENTNAME)
-     .ParentStockLocationFullNameTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.PARENTSTOCKLOCATIONFULLNAME)
-     .LabelClientIDComboBox.SelectedValue = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.LABELCLIENTID)
-     .ManufacturerIDComboBox.SelectedValue = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.MANUFACTURERID)
-     .ManufacturerSerialNoTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.MANUFACTURERSERIALNO)
-     .ManufactureYearComboBox.SelectedValue = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.MANUFACTUREYEAR)
-     .ModuleSerialNoTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.MODULESERIALNO)
-     .CompositeOwnerClientNameTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.COMPOSITEOWNERCLIENTNAME)
-     .WorkflowTypeNameTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.WORKFLOWTYPENAME)
-     .WorkflowTypeTrafficlightID = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.WORKFLOWTYPETRAFFICLIGHTID)
-     .ServiceContractID = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.SERVICECONTRACTID)
-     .ServiceContractNameTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.SERVICECONTRACTNAME)
-     .StockLocationFullNameTextBox.Value = _tab.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.STOCKLOCATIONFULLNAME)
-     .HasCheckInPhoto = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.HASCHECKINPHOTO)
-     .DispatchOrderID = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.DISPATCHORDERID)
-     .DispatchOrderNoTextBox.Value = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.DISPATCHORDERNO)
-     .DispatchOrderAvailableToProcessByUID = _tab.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.DISPATCHORDERAVAILABLETOPROCESSBYUID)
-     .IsGasRegulator = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISGASREGULATOR)
-     .IsAllFoundInAssetAudit = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISALLFOUNDINASSETAUDIT)
-     .IsAllInvalidAsset = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISALLINVALIDASSET)
-     .IsForeignAsset = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISFOREIGNASSET)
-     .IsDispatchLayer = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISDISPATCHLAYER)
-     .IsInternalStockCageReq = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISINTERNALSTOCKCAGEREQ)
+     .AssetID = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ASSETID)
+     .StocktakeItemStatusID = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.STOCKTAKEITEMSTATUSID)
+     .AssetStatusID = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ASSETSTATUSID)
+     .LocationID = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.LOCATIONID)
+     .AssetTypeID = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ASSETTYPEID)
+     .AssetTypeNameTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ASSETTYPENAME)
+     .AssetStatusNameTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ASSETSTATUSNAME)
+     .ModelGroupNameTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.MODELGROUPNAME)
+     .CriticalFailureCategoryNameTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.CRITICALFAILURECATEGORYNAME)
+     .BadgeClientIDComboBox.SelectedValue = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.BADGECLIENTID)
+     .ConsignmentClientID = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.CONSIGNMENTCLIENTID)
+     .ConsignmentClientNameTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.CONSIGNMENTCLIENTNAME)
+     .ParentStockLocationFullNameTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.PARENTSTOCKLOCATIONFULLNAME)
+     .LabelClientIDComboBox.SelectedValue = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.LABELCLIENTID)
+     .ManufacturerIDComboBox.SelectedValue = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.MANUFACTURERID)
+     .ManufacturerSerialNoTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.MANUFACTURERSERIALNO)
+     .ManufactureYearComboBox.SelectedValue = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.MANUFACTUREYEAR)
+     .ModuleSerialNoTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.MODULESERIALNO)
+     .CompositeOwnerClientNameTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.COMPOSITEOWNERCLIENTNAME)
+     .WorkflowTypeNameTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.WORKFLOWTYPENAME)
+     .WorkflowTypeTrafficlightID = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.WORKFLOWTYPETRAFFICLIGHTID)
+     .ServiceContractID = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.SERVICECONTRACTID)
+     .ServiceContractNameTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.SERVICECONTRACTNAME)
+     .StockLocationFullNameTextBox.Value = _tab.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.STOCKLOCATIONFULLNAME)
+     .HasCheckInPhoto = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.HASCHECKINPHOTO)
+     .DispatchOrderID = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.DISPATCHORDERID)
+     .DispatchOrderNoTextBox.Value = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.DISPATCHORDERNO)
+     .DispatchOrderAvailableToProcessByUID = _tab.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.DISPATCHORDERAVAILABLETOPROCESSBYUID)
+     .IsGasRegulator = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISGASREGULATOR)
+     .IsAllFoundInAssetAudit = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISALLFOUNDINASSETAUDIT)
+     .IsAllInvalidAsset = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISALLINVALIDASSET)
+     .IsForeignAsset = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISFOREIGNASSET)
+     .IsDispatchLayer = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISDISPATCHLAYER)
+     .IsInternalStockCageReq = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISINTERNALSTOCKCAGEREQ)
 
      _cfg.BusinessLogic.AssetTypeID_TextChanged(sender, e)
      ' The model is assigned only after the asset type handler has run. Keep this order when
      ' adding steps between them.
-     .AssetModelIDComboBox.SelectedValue = _res_search.Data.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ASSETMODELID)
+     .AssetModelIDComboBox.SelectedValue = _res_search.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ASSETMODELID)
 
      ' Requirement flags are read only for a known status other than 4 and 5. Otherwise they stay
      ' False from the reset above, and the stock layer is not required.
      If .StocktakeItemStatusID.HasValue AndAlso .StocktakeItemStatusID <> 4 AndAlso Not .StocktakeItemStatusID = 5 Then
       .IsStockLayerRequired = True
 
-      .HasModuleSerialNo = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.HASMODULESERIALNO)
-      .IsAssetModelReq = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISASSETMODELREQ)
-      .IsBadgeClientReq = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISBADGECLIENTREQ)
-      .IsCompositeModuleSerialNoReq = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISCOMPOSITEMODULESERIALNOREQ)
-      .IsLabelClientReq = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISLABELCLIENTREQ)
-      .IsManufacturerSerialNoReq = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISMANUFACTURERSERIALNOREQ)
-      .IsModuleSerialNoReq = _tab.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.Asset_StockTakeSearch.Fields.ISMODULESERIALNOREQ)
+      .HasModuleSerialNo = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.HASMODULESERIALNO)
+      .IsAssetModelReq = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISASSETMODELREQ)
+      .IsBadgeClientReq = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISBADGECLIENTREQ)
+      .IsCompositeModuleSerialNoReq = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISCOMPOSITEMODULESERIALNOREQ)
+      .IsLabelClientReq = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISLABELCLIENTREQ)
+      .IsManufacturerSerialNoReq = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISMANUFACTURERSERIALNOREQ)
+      .IsModuleSerialNoReq = _tab.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_StockTakeSearch.Fields.ISMODULESERIALNOREQ)
      End If
     End If
 
@@ -249,7 +249,7 @@ FillData:
   Friend Function Main_PostSave(sender As Object, e As EventArgs, isTabSuccess As Boolean) As Common.Structures.ICustomMethodResult
    With _cfg.Fields
     If .IsAllFoundInAssetAudit = True Then
-     Dim _res_stocktakeStockLocation As Framework.CacheItem = Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.Get(.StocktakeStockLocationID)
+     Dim _res_stocktakeStockLocation As GALROREN.Common.DAL.Framework.CacheItem = Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.Get(.StocktakeStockLocationID)
      If _res_stocktakeStockLocation.Success = False Then
       Return New Common.Structures.CustomMethodError(_res_stocktakeStockLocation)
      ElseIf _res_stocktakeStockLocation.IsSingleRow = False Then
@@ -259,8 +259,8 @@ FillData:
      ' Field(Of Integer) throws on a database null, so both counts must come back non-null. The
      ' prompt appears only when audit assets are done but other assets are still pending.
      ' Answering No closes the screen.
-     If _res_stocktakeStockLocation.Data.Rows(0).Field(Of Integer)(Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.Fields.PENDINGINASSETAUDITCOUNT) = 0 AndAlso
-      _res_stocktakeStockLocation.Data.Rows(0).Field(Of Integer)(Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.Fields.PENDINGCOUNT) > 0 AndAlso
+     If _res_stocktakeStockLocation.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.StocktakeStockLocation_StocktakeAssetCount.Fields.PENDINGINASSETAUDITCOUNT) = 0 AndAlso
+      _res_stocktakeStockLocation.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.StocktakeStockLocation_StocktakeAssetCount.Fields.PENDINGCOUNT) > 0 AndAlso
       RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowYesNo($"All Audit Assets have been re-sorted from this Stock Cage.{vbCrLf}{vbCrLf}Do you want to continue re-sorting the remaining Asset(s)?", False) = vbNo Then
 
       RalnoRo.WinForms.Base.MainForm.CloseScreen(_cfg)
@@ -268,7 +268,7 @@ FillData:
     End If
 
     If .IsAllInvalidAsset = True Then
-     Dim _res_stocktakeStockLocation As Framework.CacheItem = Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.Get(.StocktakeStockLocationID)
+     Dim _res_stocktakeStockLocation As GALROREN.Common.DAL.Framework.CacheItem = Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.Get(.StocktakeStockLocationID)
      If _res_stocktakeStockLocation.Success = False Then
       Return New Common.Structures.CustomMethodError(_res_stocktakeStockLocation)
      ElseIf _res_stocktakeStockLocation.IsSingleRow = False Then
@@ -277,8 +277,8 @@ FillData:
 
      ' Same rule as above for invalid assets on a dispatch pallet. Both checks can run in one
      ' save.
-     If _res_stocktakeStockLocation.Data.Rows(0).Field(Of Integer)(Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.Fields.PENDINGINVALIDASSETCOUNT) = 0 AndAlso
-      _res_stocktakeStockLocation.Data.Rows(0).Field(Of Integer)(Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeAssetCount.Fields.PENDINGCOUNT) > 0 AndAlso
+     If _res_stocktakeStockLocation.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.StocktakeStockLocation_StocktakeAssetCount.Fields.PENDINGINVALIDASSETCOUNT) = 0 AndAlso
+      _res_stocktakeStockLocation.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.StocktakeStockLocation_StocktakeAssetCount.Fields.PENDINGCOUNT) > 0 AndAlso
       RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowYesNo($"All Invalid Assets have been re-sorted from this Dispatch Pallet.{vbCrLf}{vbCrLf}Do you want to continue re-sorting the remaining Asset(s)?", False) = vbNo Then
 
       RalnoRo.WinForms.Base.MainForm.CloseScreen(_cfg)
@@ -287,7 +287,7 @@ FillData:
 
     ' This runs after the checks above even if the screen has just been closed.
     If .DispatchOrderID IsNot Nothing Then
-     Dim _res_dispatchOrder_IsUpdated As Framework.ProcResult = Helpers.APSV.DataLayer.DispatchOrder_IsUpdated.Execute(.DispatchOrderID)
+     Dim _res_dispatchOrder_IsUpdated As GALROREN.Common.DAL.Framework.ProcResult = Helpers.APSV.DataLayer.DispatchOrder_IsUpdated.Execute(.DispatchOrderID)
      If _res_dispatchOrder_IsUpdated.Success = False Then Return New Common.Structures.CustomMethodError(_res_dispatchOrder_IsUpdated)
     End If
 
@@ -316,11 +316,11 @@ FillData:
     _cfg.BusinessLogic.IsCompositeModuleSerialNoReq_TextChanged(sender, e)
 
     If .AssetModelIDComboBox.SelectedValue IsNot Nothing Then
-     Dim _res_modelGroup As Framework.CacheItem = Helpers.APSV.DataLayer.ModelGroup.Get(.AssetModelIDComboBox.SelectedValue, .ServiceContractID, Nothing, .ConsignmentClientID, .IsForeignAsset, False, False, False)
+     Dim _res_modelGroup As GALROREN.Common.DAL.Framework.CacheItem = Helpers.APSV.DataLayer.ModelGroup.Get(.AssetModelIDComboBox.SelectedValue, .ServiceContractID, Nothing, .ConsignmentClientID, .IsForeignAsset, False, False, False)
      If _res_modelGroup.Success = False Then
       Return New Common.Structures.CustomMethodError(_res_modelGroup)
      ElseIf _res_modelGroup.IsSingleRow Then
-      .ModelGroupNameTextBox.Value = _res_modelGroup.Data.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.ModelGroup.Fields.MODELGROUPNAME)
+      .ModelGroupNameTextBox.Value = _res_modelGroup.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.ModelGroup.Fields.MODELGROUPNAME)
      Else
       .ModelGroupNameTextBox.Value = Nothing
      End If
@@ -360,7 +360,7 @@ FillData:
       RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(_errorMsg, False)
       Return New Common.Structures.CustomMethodCancel
      Else
-      Dim _res_AddStockLocation As Framework.ProcResult
+      Dim _res_AddStockLocation As GALROREN.Common.DAL.Framework.ProcResult
 
       If .IsDispatchPalletAssetWithReSort = True AndAlso .DispatchOrderAvailableToProcessByUID IsNot Nothing Then
        _res_AddStockLocation = Helpers.APSV.DataLayer.StockLocation_AddDispatchPallet.Execute(.DispatchOrderID, .LayerCountTextBox.Value, .LocationID, .SuggestedParentStockLocationFullNameTextBox.Value, Nothing, Nothing)
@@ -456,11 +456,11 @@ FillData:
   Friend Function ReSortParentStockLocationNameTextBox_Validated(sender As Object, e As EventArgs) As Common.Structures.ICustomMethodResult
    With _cfg.Fields
     If .IsGasRegulator = True AndAlso .ReSortParentStockLocationNameTextBox.Value IsNot Nothing Then
-     Dim _res_stockLocation_StockCageSearch As Framework.CacheItem = Helpers.APSV.DataLayer.StockLocation_StockCageSearch.Get(.ReSortParentStockLocationNameTextBox.Value, Nothing)
+     Dim _res_stockLocation_StockCageSearch As GALROREN.Common.DAL.Framework.CacheItem = Helpers.APSV.DataLayer.StockLocation_StockCageSearch.Get(.ReSortParentStockLocationNameTextBox.Value, Nothing)
      If _res_stockLocation_StockCageSearch.IsEmpty = False AndAlso _res_stockLocation_StockCageSearch.IsSingleRow = False Then
       Return New Common.Structures.CustomMethodSingleRowDataError(_res_stockLocation_StockCageSearch)
      ElseIf _res_stockLocation_StockCageSearch.IsEmpty = False Then
-      .ReSortParentStockLocationName_IsInternal = _res_stockLocation_StockCageSearch.Data.Rows(0).Field(Of Boolean)(Helpers.APSV.DataLayer.StockLocation_StockCageSearch.Fields.ISINTERNAL)
+      .ReSortParentStockLocationName_IsInternal = _res_stockLocation_StockCageSearch.Data.Rows(0).Field(Of Boolean)(GALROREN.Common.DAL.Silos.StockLocation_StockCageSearch.Fields.ISINTERNAL)
 
       ' State is refreshed after IsInternal is set so the layer box reflects the new value before
       ' it is filled or cleared.
@@ -495,21 +495,21 @@ FillData:
     ' Without re-sort, the stocktake's temporary cage is suggested and also pre-filled as the
     ' re-sort target.
     If .IsStockCageAssetWithoutReSort = True Then
-     Dim _res_stocktakeStockLocation_TempStockCageStockLocationID As Framework.CacheItem = Helpers.APSV.DataLayer.StocktakeStockLocation_TempStockCageStockLocationID.Get(.StocktakeStockLocationID)
+     Dim _res_stocktakeStockLocation_TempStockCageStockLocationID As GALROREN.Common.DAL.Framework.CacheItem = Helpers.APSV.DataLayer.StocktakeStockLocation_TempStockCageStockLocationID.Get(.StocktakeStockLocationID)
      If _res_stocktakeStockLocation_TempStockCageStockLocationID.Success = False Then
       Return New Common.Structures.CustomMethodError(_res_stocktakeStockLocation_TempStockCageStockLocationID)
      ElseIf _res_stocktakeStockLocation_TempStockCageStockLocationID.IsSingleRow = False Then
       Return New Common.Structures.CustomMethodSingleRowDataError(_res_stocktakeStockLocation_TempStockCageStockLocationID)
      End If
 
-     .SuggestedStockLocationID = _res_stocktakeStockLocation_TempStockCageStockLocationID.Data.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.StocktakeStockLocation_TempStockCageStockLocationID.Fields.STOCKCAGESTOCKLOCATIONID)
-     .SuggestedStockLocationNameTextBox.Value = _res_stocktakeStockLocation_TempStockCageStockLocationID.Data.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.StocktakeStockLocation_TempStockCageStockLocationID.Fields.STOCKCAGESTOCKLOCATIONNAME)
-     .SuggestedParentStockLocationFullNameTextBox.Value = _res_stocktakeStockLocation_TempStockCageStockLocationID.Data.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.StocktakeStockLocation_TempStockCageStockLocationID.Fields.PARENTSTOCKLOCATIONFULLNAME)
-     .LayerCountTextBox.Value = _res_stocktakeStockLocation_TempStockCageStockLocationID.Data.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.StocktakeStockLocation_TempStockCageStockLocationID.Fields.LAYERCOUNT)
+     .SuggestedStockLocationID = _res_stocktakeStockLocation_TempStockCageStockLocationID.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StocktakeStockLocation_TempStockCageStockLocationID.Fields.STOCKCAGESTOCKLOCATIONID)
+     .SuggestedStockLocationNameTextBox.Value = _res_stocktakeStockLocation_TempStockCageStockLocationID.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.StocktakeStockLocation_TempStockCageStockLocationID.Fields.STOCKCAGESTOCKLOCATIONNAME)
+     .SuggestedParentStockLocationFullNameTextBox.Value = _res_stocktakeStockLocation_TempStockCageStockLocationID.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.StocktakeStockLocation_TempStockCageStockLocationID.Fields.PARENTSTOCKLOCATIONFULLNAME)
+     .LayerCountTextBox.Value = _res_stocktakeStockLocation_TempStockCageStockLocationID.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StocktakeStockLocation_TempStockCageStockLocationID.Fields.LAYERCOUNT)
 
-     .ReSortParentStockLocationNameTextBox.Value = _res_stocktakeStockLocation_TempStockCageStockLocationID.Data.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.StocktakeStockLocation_TempStockCageStockLocationID.Fields.STOCKCAGESTOCKLOCATIONNAME)
+     .ReSortParentStockLocationNameTextBox.Value = _res_stocktakeStockLocation_TempStockCageStockLocationID.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.StocktakeStockLocation_TempStockCageStockLocationID.Fields.STOCKCAGESTOCKLOCATIONNAME)
     Else
-     Dim _res_suggested As Framework.CacheItem
+     Dim _res_suggested As GALROREN.Common.DAL.Framework.CacheItem
 
      If .IsDispatchPalletAssetWithReSort = True AndAlso .DispatchOrderAvailableToProcessByUID IsNot Nothing Then
       _res_suggested = Helpers.APSV.DataLayer.StockLocation_SuggestedDispatchPallet.Get(.AssetID, .DispatchOrderID, Nothing, Nothing)
@@ -524,15 +524,15 @@ FillData:
       ElseIf _res_suggested.IsEmpty = False Then
 
        If .IsDispatchPalletAssetWithReSort = True AndAlso .DispatchOrderAvailableToProcessByUID IsNot Nothing Then
-        .SuggestedStockLocationID = _res_suggested.Data.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.StockLocation_SuggestedDispatchPallet.Fields.DISPATCHPALLETSTOCKLOCATIONID)
-        .SuggestedStockLocationNameTextBox.Value = _res_suggested.Data.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.StockLocation_SuggestedDispatchPallet.Fields.DISPATCHPALLETSTOCKLOCATIONNAME)
-        .SuggestedParentStockLocationFullNameTextBox.Value = _res_suggested.Data.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.StockLocation_SuggestedDispatchPallet.Fields.PARENTSTOCKLOCATIONFULLNAME)
-        .LayerCountTextBox.Value = _res_suggested.Data.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.StockLocation_SuggestedDispatchPallet.Fields.LAYERCOUNT)
+        .SuggestedStockLocationID = _res_suggested.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StockLocation_SuggestedDispatchPallet.Fields.DISPATCHPALLETSTOCKLOCATIONID)
+        .SuggestedStockLocationNameTextBox.Value = _res_suggested.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.StockLocation_SuggestedDispatchPallet.Fields.DISPATCHPALLETSTOCKLOCATIONNAME)
+        .SuggestedParentStockLocationFullNameTextBox.Value = _res_suggested.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.StockLocation_SuggestedDispatchPallet.Fields.PARENTSTOCKLOCATIONFULLNAME)
+        .LayerCountTextBox.Value = _res_suggested.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StockLocation_SuggestedDispatchPallet.Fields.LAYERCOUNT)
        Else
-        .SuggestedStockLocationID = _res_suggested.Data.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.StockLocation_SuggestedStockCageByAssetID.Fields.STOCKCAGESTOCKLOCATIONID)
-        .SuggestedStockLocationNameTextBox.Value = _res_suggested.Data.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.StockLocation_SuggestedStockCageByAssetID.Fields.STOCKCAGESTOCKLOCATIONNAME)
-        .SuggestedParentStockLocationFullNameTextBox.Value = _res_suggested.Data.Rows(0).Field(Of String)(Helpers.APSV.DataLayer.StockLocation_SuggestedStockCageByAssetID.Fields.PARENTSTOCKLOCATIONFULLNAME)
-        .LayerCountTextBox.Value = _res_suggested.Data.Rows(0).Field(Of Integer?)(Helpers.APSV.DataLayer.StockLocation_SuggestedStockCageByAssetID.Fields.LAYERCOUNT)
+        .SuggestedStockLocationID = _res_suggested.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StockLocation_SuggestedStockCageByAssetID.Fields.STOCKCAGESTOCKLOCATIONID)
+        .SuggestedStockLocationNameTextBox.Value = _res_suggested.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.StockLocation_SuggestedStockCageByAssetID.Fields.STOCKCAGESTOCKLOCATIONNAME)
+        .SuggestedParentStockLocationFullNameTextBox.Value = _res_suggested.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.StockLocation_SuggestedStockCageByAssetID.Fields.PARENTSTOCKLOCATIONFULLNAME)
+        .LayerCountTextBox.Value = _res_suggested.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StockLocation_SuggestedStockCageByAssetID.Fields.LAYERCOUNT)
        End If
       Else
        ' SuggestedStockLocationID is left unchanged here. Only the displayed names and the layer
@@ -582,12 +582,12 @@ FillData:
    With _cfg.Fields
 
     If .StocktakeID IsNot Nothing Then
-     Dim _res_stocktake_CalcTotals As Framework.ProcResult = Helpers.APSV.DataLayer.Stocktake_CalcTotals.Execute(.StocktakeID, False, Nothing)
+     Dim _res_stocktake_CalcTotals As GALROREN.Common.DAL.Framework.ProcResult = Helpers.APSV.DataLayer.Stocktake_CalcTotals.Execute(.StocktakeID, False, Nothing)
      If _res_stocktake_CalcTotals.Success = False Then
       Return New Common.Structures.CustomMethodError(_res_stocktake_CalcTotals)
      End If
 
-     Dim _res_dispatchOrder_CalcTotals As Framework.ProcResult = Helpers.APSV.DataLayer.DispatchOrder_CalcTotals.Execute(Nothing, True, Nothing)
+     Dim _res_dispatchOrder_CalcTotals As GALROREN.Common.DAL.Framework.ProcResult = Helpers.APSV.DataLayer.DispatchOrder_CalcTotals.Execute(Nothing, True, Nothing)
      If _res_dispatchOrder_CalcTotals.Success = False Then
       Return New Common.Structures.CustomMethodError(_res_dispatchOrder_CalcTotals)
      End If

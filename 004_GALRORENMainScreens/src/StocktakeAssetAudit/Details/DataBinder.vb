@@ -106,7 +106,7 @@ Namespace StocktakeAssetAudit.Details
                         If Not StocktakeAssetAudit_ValidImportGrid_DATA.CacheItem.Success Then Throw New GALROREN.Common.Structures.ScreenDataException(StocktakeAssetAudit_ValidImportGrid_DATA.CacheItem, False, False)
 
                         'Grid Presentation
-                        .StocktakeAssetAudit_ValidImportGrid.ControlPermissions.RuntimePermissionType = WFS.PermissionType.AccessAllowed
+                        .StocktakeAssetAudit_ValidImportGrid.ControlPermissions.RuntimePermissionType = Security.PermissionType.AccessAllowed
 
                         Dim dt = StocktakeAssetAudit_ValidImportGrid_DATA.CacheItem.Data
 
@@ -171,9 +171,9 @@ Namespace StocktakeAssetAudit.Details
 
                             ' Update Error Column and Button Visibility
                             If .StocktakeAssetAudit_ValidImportGrid.ErrorData.Rows.Count > unmatchedRows.Count Then
-                                Fields.StocktakeAssetAudit_ValidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = WFS.PermissionType.ReadOnly
+                                Fields.StocktakeAssetAudit_ValidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Security.PermissionType.ReadOnly
                             Else
-                                Fields.StocktakeAssetAudit_ValidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = WFS.PermissionType.NotApplicable
+                                Fields.StocktakeAssetAudit_ValidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Security.PermissionType.NotApplicable
                             End If
 
                             ' The merged rows carry values that were not saved, so the grid stays
@@ -182,7 +182,7 @@ Namespace StocktakeAssetAudit.Details
 
                         Else
                             ' No Error Data so Hide Error Column and Button
-                            Fields.StocktakeAssetAudit_ValidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = WFS.PermissionType.NotApplicable
+                            Fields.StocktakeAssetAudit_ValidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Security.PermissionType.NotApplicable
                             ' No failed rows came back, so nothing is pending on this grid.
                             .StocktakeAssetAudit_ValidImportGrid.IsDirty = False
 
@@ -194,11 +194,11 @@ Namespace StocktakeAssetAudit.Details
                         ' ErrorData has been cleared first, so the next refresh only shows fetched
                         ' data unless new errors are supplied.
                         .StocktakeAssetAudit_ValidImportGrid.RefreshGrid(dt, Nothing)
-                        .StocktakeAssetAudit_ValidImportGrid.ControlPermissions.DesignPermissionType = WFS.PermissionType.AccessAllowed
+                        .StocktakeAssetAudit_ValidImportGrid.ControlPermissions.DesignPermissionType = Security.PermissionType.AccessAllowed
 
                     Else
                         'No data in the grid
-                        .StocktakeAssetAudit_ValidImportGrid.ControlPermissions.DesignPermissionType = WFS.PermissionType.NotApplicable
+                        .StocktakeAssetAudit_ValidImportGrid.ControlPermissions.DesignPermissionType = Security.PermissionType.NotApplicable
                     End If
 
                     ' Applied after both branches so the grid is hidden when there is no
@@ -228,7 +228,7 @@ Namespace StocktakeAssetAudit.Details
                         If Not StocktakeAssetAudit_InvalidImportGrid_DATA.CacheItem.Success Then Throw New GALROREN.Common.Structures.ScreenDataException(StocktakeAssetAudit_InvalidImportGrid_DATA.CacheItem, False, False)
 
                         'Grid Presentation
-                        .StocktakeAssetAudit_InvalidImportGrid.ControlPermissions.RuntimePermissionType = WFS.PermissionType.AccessAllowed
+                        .StocktakeAssetAudit_InvalidImportGrid.ControlPermissions.RuntimePermissionType = Security.PermissionType.AccessAllowed
 
                         Dim dt = StocktakeAssetAudit_InvalidImportGrid_DATA.CacheItem.Data
 
@@ -283,9 +283,9 @@ Namespace StocktakeAssetAudit.Details
 
                             ' Update Error Column and Button Visibility
                             If .StocktakeAssetAudit_InvalidImportGrid.ErrorData.Rows.Count > unmatchedRows.Count Then
-                                Fields.StocktakeAssetAudit_InvalidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = WFS.PermissionType.ReadOnly
+                                Fields.StocktakeAssetAudit_InvalidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Security.PermissionType.ReadOnly
                             Else
-                                Fields.StocktakeAssetAudit_InvalidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = WFS.PermissionType.NotApplicable
+                                Fields.StocktakeAssetAudit_InvalidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Security.PermissionType.NotApplicable
                             End If
 
                             ' Unsaved merged values keep the grid dirty.
@@ -293,7 +293,7 @@ Namespace StocktakeAssetAudit.Details
 
                         Else
                             ' No Error Data so Hide Error Column and Button
-                            Fields.StocktakeAssetAudit_InvalidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = WFS.PermissionType.NotApplicable
+                            Fields.StocktakeAssetAudit_InvalidImportGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Security.PermissionType.NotApplicable
                             .StocktakeAssetAudit_InvalidImportGrid.IsDirty = False
 
                         End If
@@ -302,11 +302,11 @@ Namespace StocktakeAssetAudit.Details
                         .StocktakeAssetAudit_InvalidImportGrid.ErrorData = Nothing
 
                         .StocktakeAssetAudit_InvalidImportGrid.RefreshGrid(dt, Nothing)
-                        .StocktakeAssetAudit_InvalidImportGrid.ControlPermissions.DesignPermissionType = WFS.PermissionType.AccessAllowed
+                        .StocktakeAssetAudit_InvalidImportGrid.ControlPermissions.DesignPermissionType = Security.PermissionType.AccessAllowed
 
                     Else
                         'No data in the grid
-                        .StocktakeAssetAudit_InvalidImportGrid.ControlPermissions.DesignPermissionType = WFS.PermissionType.NotApplicable
+                        .StocktakeAssetAudit_InvalidImportGrid.ControlPermissions.DesignPermissionType = Security.PermissionType.NotApplicable
                     End If
 
                     .StocktakeAssetAudit_InvalidImportGrid.ControlPermissions.ApplyPermissionType()

@@ -60,7 +60,7 @@ Namespace StocktakeItem.Details
 
 					' A row without a key is treated as a load error, not as an empty stocktake.
 					If _
-						cacheItem.Data.Rows(0).Field(Of Integer?)(StockTake.Fields.STOCKTAKEID).HasValue = False Then
+						cacheItem.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEID).HasValue = False Then
 						Throw New ScreenDataException(String.Format("{0} filtering results for 'StocktakeStockLocationIDFilterComboBox': 'StocktakeID' is NULL", "An error occurred while"), False, True, Nothing, cacheItem.ParameterText)
 					End If
 
@@ -109,7 +109,7 @@ Namespace StocktakeItem.Details
 				If .StocktakeID.HasValue = True Then
 					' This relies on LoadScreenData having set CacheItem, which it does whenever
 					' StocktakeID has a value.
-					.StocktakeFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.STOCKTAKEFULLNAME, True)
+					.StocktakeFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEFULLNAME, True)
 				End If
 
 				WFSV.IsSuppressEvents = False

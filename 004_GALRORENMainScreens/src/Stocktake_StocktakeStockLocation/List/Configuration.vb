@@ -239,7 +239,7 @@ Public Class Configuration
                     ' critical-error handling.
                     If Me.IsAbortAndClose Then Exit Sub
 
-                    _businessLogic.Grid_RefreshControlPermissions()
+                    _businessLogic.Grid_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
 
             End Select
@@ -289,7 +289,7 @@ Public Class Configuration
             If MyBase.IsAbortAndClose AndAlso MyBase.IsNotValidation Then
                 _dataBinder.IsDirty = False
 
-                _businessLogic.Grid_RefreshControlPermissions()
+                _businessLogic.Grid_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
                 MainForm.ScreenCriticalError(Me)
             End If
