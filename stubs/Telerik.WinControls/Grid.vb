@@ -30,6 +30,10 @@ Namespace Telerik.WinControls.UI
         Protected Friend Overridable Function CreateNativeColumn() As DataGridViewColumn
             Return New DataGridViewTextBoxColumn
         End Function
+
+        ''' <summary>Gives the Windows Forms column what may change after it is built.</summary>
+        Protected Friend Overridable Sub UpdateNativeColumn(native As DataGridViewColumn)
+        End Sub
     End Class
 
     Public Class GridViewTextBoxColumn
@@ -65,6 +69,14 @@ Namespace Telerik.WinControls.UI
         Protected Friend Overrides Function CreateNativeColumn() As DataGridViewColumn
             Return New DataGridViewComboBoxColumn With {.DataSource = DataSource, .ValueMember = ValueMember, .DisplayMember = DisplayMember, .DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing}
         End Function
+
+        Protected Friend Overrides Sub UpdateNativeColumn(native As DataGridViewColumn)
+            Dim combo = CType(native, DataGridViewComboBoxColumn)
+            If combo.DataSource Is DataSource AndAlso combo.ValueMember = ValueMember AndAlso combo.DisplayMember = DisplayMember Then Exit Sub
+            combo.DataSource = DataSource
+            combo.ValueMember = ValueMember
+            combo.DisplayMember = DisplayMember
+        End Sub
     End Class
 
     Public Class GridViewCellEventArgs
@@ -98,10 +110,19 @@ Namespace Telerik.WinControls.UI
         Public Event CurrentRowChanged As EventHandler
 
         Private ReadOnly _columns As New List(Of GridViewDataColumn)
+        Private _isCommitting As Boolean
 
         Public Sub New()
             Controls.Add(GridControl)
-            AddHandler GridControl.CellValueChanged, Sub(s, e) If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then RaiseEvent CellValueChanged(Me, New GridViewCellEventArgs(e.RowIndex, GridControl.Columns(e.ColumnIndex).Name))
+            AddHandler GridControl.CellValueChanged, Sub(s, e)
+                                                         If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
+                                                         _isCommitting = True
+                                                         Try
+                                                             RaiseEvent CellValueChanged(Me, New GridViewCellEventArgs(e.RowIndex, GridControl.Columns(e.ColumnIndex).Name))
+                                                         Finally
+                                                             _isCommitting = False
+                                                         End Try
+                                                     End Sub
             AddHandler GridControl.CurrentCellDirtyStateChanged, Sub(s, e)
                                                                      ' Check boxes commit at once, so their change is seen without leaving the cell.
                                                                      If TypeOf GridControl.CurrentCell Is DataGridViewCheckBoxCell Then GridControl.CommitEdit(DataGridViewDataErrorContexts.Commit)
@@ -146,6 +167,19 @@ Namespace Telerik.WinControls.UI
 
         ''' <summary>Builds the shown columns from Columns.</summary>
         Public Sub BuildColumns()
+            ' The same columns again (a combo column given its choices) are updated in place, so a cell
+            ' being edited keeps its column.
+            If _columns.Select(Function(c) c.Name).SequenceEqual(GridControl.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.Name)) Then
+                For Each column In _columns
+                    Dim native = GridControl.Columns(column.Name)
+                    native.HeaderText = If(column.HeaderText, column.Name)
+                    native.Visible = column.IsVisible
+                    native.ReadOnly = column.ReadOnly
+                    column.UpdateNativeColumn(native)
+                Next
+                ApplyColumnReadOnly()
+                Exit Sub
+            End If
             GridControl.Columns.Clear()
             For Each column In _columns
                 Dim native = column.CreateNativeColumn()
@@ -222,8 +256,15 @@ Namespace Telerik.WinControls.UI
             Return rowIndex >= 0 AndAlso rowIndex < GridControl.Rows.Count AndAlso (GridControl.Rows(rowIndex).IsNewRow OrElse CType(GridControl, NewRowDataGridView).IsAddedRow(GetDataRow(rowIndex)))
         End Function
 
+        ''' <summary>Commits the cell being edited; while a committed value is being handed on there is nothing to commit.</summary>
         Public Sub EndEdit()
-            GridControl.EndEdit()
+            If _isCommitting Then Exit Sub
+            _isCommitting = True
+            Try
+                GridControl.EndEdit()
+            Finally
+                _isCommitting = False
+            End Try
         End Sub
 
         Public Sub InvalidateRow(rowIndex As Integer)
@@ -280,7 +321,38 @@ Namespace Telerik.WinControls.UI
             End Try
         End Sub
 
+        Private _editedCell As Point = New Point(-1, -1)
+        Private _editedCellValue As Object
+
+        Protected Overrides Sub OnCellBeginEdit(e As DataGridViewCellCancelEventArgs)
+            MyBase.OnCellBeginEdit(e)
+            If e.Cancel Then Exit Sub
+            _editedCell = New Point(e.ColumnIndex, e.RowIndex)
+            _editedCellValue = Rows(e.RowIndex).Cells(e.ColumnIndex).Value
+        End Sub
+
+        Protected Overrides Sub OnCellEndEdit(e As DataGridViewCellEventArgs)
+            _editedCell = New Point(-1, -1)
+            MyBase.OnCellEndEdit(e)
+        End Sub
+
+        ''' <summary>
+        ''' A cell left as it was is no change (Mono commits every edited cell, an untouched empty one
+        ''' as an empty text): only a changed value is passed on, an empty text where there was none
+        ''' stays none.
+        ''' </summary>
         Protected Overrides Sub OnCellValueChanged(e As DataGridViewCellEventArgs)
+            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso _editedCell = New Point(e.ColumnIndex, e.RowIndex) Then
+                Dim cell = Rows(e.RowIndex).Cells(e.ColumnIndex)
+                Dim value = cell.Value
+                Dim wasEmpty = _editedCellValue Is Nothing OrElse _editedCellValue Is DBNull.Value
+                If wasEmpty AndAlso TypeOf value Is String AndAlso CStr(value) = "" Then
+                    cell.Value = If(_editedCellValue, DBNull.Value)
+                    Exit Sub
+                End If
+                If Object.Equals(value, _editedCellValue) OrElse wasEmpty AndAlso (value Is Nothing OrElse value Is DBNull.Value) Then Exit Sub
+                _editedCellValue = value
+            End If
             If e.RowIndex >= 0 AndAlso e.RowIndex < Rows.Count AndAlso IsAddedRow(TryCast(Rows(e.RowIndex).DataBoundItem, DataRowView)?.Row) Then _isAddedRowEdited = True
             MyBase.OnCellValueChanged(e)
         End Sub

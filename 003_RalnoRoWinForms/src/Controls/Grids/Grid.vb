@@ -147,7 +147,6 @@ Namespace Controls.Grids
             If Not IsInitialised Then Initialise()
             Dim previousKey = If(keyValue, CurrentRow?.Value(If(KeyColumnName, "")))
             Me.Data = data
-            If ErrorData Is Nothing AndAlso data IsNot Nothing Then ErrorData = data.Clone()
             TelerikGrid.DataSource = data
             IsDirty = False
             If previousKey IsNot Nothing AndAlso KeyColumnName IsNot Nothing Then SelectRow(previousKey)

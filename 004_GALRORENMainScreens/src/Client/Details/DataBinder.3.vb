@@ -40,7 +40,7 @@ Partial Public Class DataBinder
                 RefreshGridCombos_ClientAssetModelGrid()
 
                 ' perform database fetch and display results on grid
-                ClientAssetModelGrid_DATA.CacheItem = ClientAssetModel.Get(frm.ClientID)
+                ClientAssetModelGrid_DATA.CacheItem = APSV.DataLayer.ClientAssetModel.Get(frm.ClientID)
                 ' A failed fetch is raised as ScreenDataException so that the first Catch passes
                 ' its parameter text and user message to the abort handler.
                 If Not ClientAssetModelGrid_DATA.CacheItem.Success Then Throw New ScreenDataException(ClientAssetModelGrid_DATA.CacheItem)
@@ -206,7 +206,7 @@ Partial Public Class DataBinder
                 RefreshGridCombos_ClientBadgeLabelGrid()
 
                 ' perform database fetch and display results on grid
-                ClientBadgeLabelGrid_DATA.CacheItem = ClientBadgeLabel.Get(frm.ClientID)
+                ClientBadgeLabelGrid_DATA.CacheItem = APSV.DataLayer.ClientBadgeLabel.Get(frm.ClientID)
                 ' A failed fetch is raised as ScreenDataException so that it is reported through
                 ' the abort handler.
                 If Not ClientBadgeLabelGrid_DATA.CacheItem.Success Then Throw New ScreenDataException(ClientBadgeLabelGrid_DATA.CacheItem)
@@ -355,7 +355,7 @@ Partial Public Class DataBinder
             If frm.ClientID.HasValue Then
 
                 ' perform database fetch and display results on grid
-                ClientAssetTypeGrid_DATA.CacheItem = ClientAssetType_List.Get(frm.ClientID)
+                ClientAssetTypeGrid_DATA.CacheItem = APSV.DataLayer.ClientAssetType_List.Get(frm.ClientID)
                 ' A failed fetch is raised as ScreenDataException so that the abort handler
                 ' receives its details.
                 If Not ClientAssetTypeGrid_DATA.CacheItem.Success Then Throw New ScreenDataException(ClientAssetTypeGrid_DATA.CacheItem)

@@ -27,11 +27,11 @@ Namespace Client.Details
                     Where r.Field(Of Boolean?)(Fields.ClientInvoiceLineTypeGrid_Columns.COLUMN_HASCHANGED.ColumnName) AndAlso Not r.Field(Of Boolean?)(Fields.ClientInvoiceLineTypeGrid_Columns.COLUMN_ISDELETED.ColumnName))
                     ' This grid has no delete pass. Rows flagged deleted are neither removed nor
                     ' saved here.
-                    Dim result = ClientInvoiceLineType_IsSelected.Execute(changedRow.Field(Of Integer?)(ClientInvoiceLineType_GridList.Fields.CLIENTID), changedRow.Field(Of Integer?)(ClientInvoiceLineType_GridList.Fields.INVOICELINETYPEID), changedRow.Field(Of Boolean?)(ClientInvoiceLineType_GridList.Fields.ISSELECTED))
+                    Dim result = APSV.DataLayer.ClientInvoiceLineType_IsSelected.Execute(changedRow.Field(Of Integer?)(ClientInvoiceLineType_GridList.Fields.CLIENTID), changedRow.Field(Of Integer?)(ClientInvoiceLineType_GridList.Fields.INVOICELINETYPEID), changedRow.Field(Of Boolean?)(ClientInvoiceLineType_GridList.Fields.ISSELECTED))
                     If Not result.Success Then
                         ' Only non-validation failures are logged. Validation failures still reach
                         ' the user through the row's error text.
-                        If result.IsNotValidation Then LogScreenProcResultError(result)
+                        If result.IsNotValidation Then MainForm.LogScreenProcResultError(result)
                         changedRow.SetField(Fields.ClientInvoiceLineTypeGrid_Columns.COLUMN_ERRORTEXT.ColumnName, result.UserErrorMessage)
                         changedRow.SetField(Fields.ClientInvoiceLineTypeGrid_Columns.COLUMN_ERRORFLAG.ColumnName, True)
 
@@ -67,9 +67,9 @@ Namespace Client.Details
                                         Where r.Field(Of Boolean?)(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_ISDELETED.ColumnName))
                     ' The row keeps its grid values after a failed delete, so it can be shown
                     ' again with its error text.
-                    Dim result = ClientInvoiceGroup.Delete(deletedRow.Field(Of Integer?)(ClientInvoiceGroup.Fields.CLIENTINVOICEGROUPID))
+                    Dim result = APSV.DataLayer.ClientInvoiceGroup.Delete(deletedRow.Field(Of Integer?)(ClientInvoiceGroup.Fields.CLIENTINVOICEGROUPID))
                     If Not result.Success Then
-                        If result.IsNotValidation Then LogScreenProcResultError(result)
+                        If result.IsNotValidation Then MainForm.LogScreenProcResultError(result)
                         deletedRow.SetField(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_ERRORTEXT.ColumnName, result.UserErrorMessage)
                         deletedRow.SetField(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_ERRORFLAG.ColumnName, True)
 
@@ -89,9 +89,9 @@ Namespace Client.Details
                     Where r.Field(Of Boolean?)(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_HASCHANGED.ColumnName) AndAlso Not r.Field(Of Boolean?)(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_ISDELETED.ColumnName))
                     ' CLIENTINVOICEGROUPID is passed with the other values, so Save receives the
                     ' row's key whether the row is new or existing.
-                    Dim result = ClientInvoiceGroup.Save(changedRow.Field(Of Integer?)(ClientInvoiceGroup.Fields.CLIENTID), changedRow.Field(Of Integer?)(ClientInvoiceGroup.Fields.CLIENTINVOICEGROUPID), changedRow.Field(Of String)(ClientInvoiceGroup.Fields.CLIENTINVOICEGROUPNAME), changedRow.Field(Of String)(ClientInvoiceGroup.Fields.DESCRIPTION), changedRow.Field(Of Boolean?)(ClientInvoiceGroup.Fields.ISACTIVE))
+                    Dim result = APSV.DataLayer.ClientInvoiceGroup.Save(changedRow.Field(Of Integer?)(ClientInvoiceGroup.Fields.CLIENTID), changedRow.Field(Of Integer?)(ClientInvoiceGroup.Fields.CLIENTINVOICEGROUPID), changedRow.Field(Of String)(ClientInvoiceGroup.Fields.CLIENTINVOICEGROUPNAME), changedRow.Field(Of String)(ClientInvoiceGroup.Fields.DESCRIPTION), changedRow.Field(Of Boolean?)(ClientInvoiceGroup.Fields.ISACTIVE))
                     If Not result.Success Then
-                        If result.IsNotValidation Then LogScreenProcResultError(result)
+                        If result.IsNotValidation Then MainForm.LogScreenProcResultError(result)
                         changedRow.SetField(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_ERRORTEXT.ColumnName, result.UserErrorMessage)
                         changedRow.SetField(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_ERRORFLAG.ColumnName, True)
 
@@ -118,9 +118,9 @@ Namespace Client.Details
                 'Remove Here
                 For Each deletedRow In (From r In screenFields.ClientAssetModelGrid.Data
                                         Where r.Field(Of Boolean?)(Fields.ClientAssetModelGrid_Columns.COLUMN_ISDELETED.ColumnName))
-                    Dim result = ClientAssetModel.Delete(deletedRow.Field(Of Integer?)(ClientAssetModel.Fields.CLIENTASSETMODELID))
+                    Dim result = APSV.DataLayer.ClientAssetModel.Delete(deletedRow.Field(Of Integer?)(ClientAssetModel.Fields.CLIENTASSETMODELID))
                     If Not result.Success Then
-                        If result.IsNotValidation Then LogScreenProcResultError(result)
+                        If result.IsNotValidation Then MainForm.LogScreenProcResultError(result)
                         deletedRow.SetField(Fields.ClientAssetModelGrid_Columns.COLUMN_ERRORTEXT.ColumnName, result.UserErrorMessage)
                         deletedRow.SetField(Fields.ClientAssetModelGrid_Columns.COLUMN_ERRORFLAG.ColumnName, True)
 
@@ -140,9 +140,9 @@ Namespace Client.Details
                     Where r.Field(Of Boolean?)(Fields.ClientAssetModelGrid_Columns.COLUMN_HASCHANGED.ColumnName) AndAlso Not r.Field(Of Boolean?)(Fields.ClientAssetModelGrid_Columns.COLUMN_ISDELETED.ColumnName))
                     ' The four integer values are passed exactly as they sit in the row, and
                     ' Nothing is passed through unchanged.
-                    Dim result = ClientAssetModel.Save(changedRow.Field(Of Integer?)(ClientAssetModel.Fields.ASSETMODELID), changedRow.Field(Of Integer?)(ClientAssetModel.Fields.CLIENTASSETMODELID), changedRow.Field(Of Integer?)(ClientAssetModel.Fields.CLIENTID), changedRow.Field(Of Integer?)(ClientAssetModel.Fields.MAXASSETPERSTOCKLAYER))
+                    Dim result = APSV.DataLayer.ClientAssetModel.Save(changedRow.Field(Of Integer?)(ClientAssetModel.Fields.ASSETMODELID), changedRow.Field(Of Integer?)(ClientAssetModel.Fields.CLIENTASSETMODELID), changedRow.Field(Of Integer?)(ClientAssetModel.Fields.CLIENTID), changedRow.Field(Of Integer?)(ClientAssetModel.Fields.MAXASSETPERSTOCKLAYER))
                     If Not result.Success Then
-                        If result.IsNotValidation Then LogScreenProcResultError(result)
+                        If result.IsNotValidation Then MainForm.LogScreenProcResultError(result)
                         changedRow.SetField(Fields.ClientAssetModelGrid_Columns.COLUMN_ERRORTEXT.ColumnName, result.UserErrorMessage)
                         changedRow.SetField(Fields.ClientAssetModelGrid_Columns.COLUMN_ERRORFLAG.ColumnName, True)
 
@@ -169,9 +169,9 @@ Namespace Client.Details
                 'Remove Here
                 For Each deletedRow In (From r In screenFields.ClientBadgeLabelGrid.Data
                                         Where r.Field(Of Boolean?)(Fields.ClientBadgeLabelGrid_Columns.COLUMN_ISDELETED.ColumnName))
-                    Dim result = ClientBadgeLabel.Delete(deletedRow.Field(Of Integer?)(ClientBadgeLabel.Fields.CLIENTBADGELABELID))
+                    Dim result = APSV.DataLayer.ClientBadgeLabel.Delete(deletedRow.Field(Of Integer?)(ClientBadgeLabel.Fields.CLIENTBADGELABELID))
                     If Not result.Success Then
-                        If result.IsNotValidation Then LogScreenProcResultError(result)
+                        If result.IsNotValidation Then MainForm.LogScreenProcResultError(result)
                         deletedRow.SetField(Fields.ClientBadgeLabelGrid_Columns.COLUMN_ERRORTEXT.ColumnName, result.UserErrorMessage)
                         deletedRow.SetField(Fields.ClientBadgeLabelGrid_Columns.COLUMN_ERRORFLAG.ColumnName, True)
 
@@ -189,9 +189,9 @@ Namespace Client.Details
                     Where r.Field(Of Boolean?)(Fields.ClientBadgeLabelGrid_Columns.COLUMN_HASCHANGED.ColumnName) AndAlso Not r.Field(Of Boolean?)(Fields.ClientBadgeLabelGrid_Columns.COLUMN_ISDELETED.ColumnName))
                     ' The argument order here differs from the field order in the row, so changes
                     ' to Save's signature must be matched here.
-                    Dim result = ClientBadgeLabel.Save(changedRow.Field(Of Integer?)(ClientBadgeLabel.Fields.BADGELABELCLIENTID), changedRow.Field(Of Integer?)(ClientBadgeLabel.Fields.CLIENTBADGELABELID), changedRow.Field(Of Integer?)(ClientBadgeLabel.Fields.CLIENTID))
+                    Dim result = APSV.DataLayer.ClientBadgeLabel.Save(changedRow.Field(Of Integer?)(ClientBadgeLabel.Fields.BADGELABELCLIENTID), changedRow.Field(Of Integer?)(ClientBadgeLabel.Fields.CLIENTBADGELABELID), changedRow.Field(Of Integer?)(ClientBadgeLabel.Fields.CLIENTID))
                     If Not result.Success Then
-                        If result.IsNotValidation Then LogScreenProcResultError(result)
+                        If result.IsNotValidation Then MainForm.LogScreenProcResultError(result)
                         changedRow.SetField(Fields.ClientBadgeLabelGrid_Columns.COLUMN_ERRORTEXT.ColumnName, result.UserErrorMessage)
                         changedRow.SetField(Fields.ClientBadgeLabelGrid_Columns.COLUMN_ERRORFLAG.ColumnName, True)
 

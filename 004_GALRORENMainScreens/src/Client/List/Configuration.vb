@@ -16,7 +16,7 @@ Imports RalnoRo.WinForms.Interfaces
 Namespace Client.List
 
     Public Class Configuration
-        Inherits Base.Configuration
+        Inherits RalnoRo.WinForms.Base.Configuration
 
 #Region " Private Variables "
         Private _view As View
@@ -42,7 +42,7 @@ Namespace Client.List
         ''' </summary>
         Friend ReadOnly Property Screen
             Get
-                Return ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing)
+                Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing)
             End Get
         End Property
 
@@ -209,7 +209,7 @@ Namespace Client.List
                 End Select
 
                 'Reset filters scrollbar
-                ScreenWindow.ScreenPanel.FindPanelById(View.FILTER_PANEL, Nothing).ResetScrollbars()
+                ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
 
                 'Set the state of the Fields
                 _businessLogic.RefreshState()
@@ -346,7 +346,7 @@ Namespace Client.List
         Friend Sub SelectFirstFilter()
             ' Startig focus point so second looping cycle within the Filter Panel will focus to ClientType combobox.
             ' If this starts from filter button, it will be 3rd (FilterButton -> ClientType -> FocusPoint)
-            DirectCast(ScreenWindow.ScreenPanel.FindPanelById(View.EXPANDED_FILTER_PANEL, Nothing), Control).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+            DirectCast(ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing), Control).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
         End Sub
 
         ' Used because we want to avoid re-initialising the panel EACH time we show it (We want to quickly show and hide the panel)
@@ -354,7 +354,7 @@ Namespace Client.List
             With Fields
                 ' If the content panel is not docked, nothing changes, including the collapse
                 ' button permission.
-                Dim panel = App.MainForm.ScreenDock.GetLayoutPanel(View.CONTENT_PANEL)
+                Dim panel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
                 If panel IsNot Nothing Then
                     panel.Visible = isVisible
                     If isVisible Then

@@ -30,7 +30,7 @@ Namespace ClientSIMIMEINo.Details
 		''' <summary>
 		''' This is set only in the constructor and cannot be replaced afterwards.
 		''' </summary>
-		Private ReadOnly _cfg As Base.Configuration
+		Private ReadOnly _cfg As RalnoRo.WinForms.Base.Configuration
 
 
 #Region " Filter Fields "
@@ -168,7 +168,7 @@ Namespace ClientSIMIMEINo.Details
 		''' Order matters here: _cfg first, then the controls, then the grid columns, then the grid
 		''' that reads them, and the tabs last.
 		''' </summary>
-		Public Sub New(ByVal configuration As Base.Configuration)
+		Public Sub New(ByVal configuration As RalnoRo.WinForms.Base.Configuration)
 			' This is assigned first because UseCustomKeyHandlers at the end of the constructor
 			' depends on it.
 			_cfg = configuration

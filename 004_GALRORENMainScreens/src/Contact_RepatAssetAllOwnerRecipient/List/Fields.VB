@@ -17,11 +17,11 @@ Namespace Contact_RepatAssetAllOwnerRecipient.List
 
         Private ReadOnly _cfg As Configuration
 
-        Public Property HeaderPanelTitleLabel As Label Implements IFields.HeaderPanelTitleLabel
-        Public Property HeaderPanelSubTitleLabel As Label Implements IFields.HeaderPanelSubTitleLabel
-        Public Property HeaderPanelUserInfoLabel As Label Implements IFields.HeaderPanelUserInfoLabel
-        Public Property AppScreenID As Integer? Implements IFields.AppScreenID
-        Public Property Tabs As TabStrip Implements IFields.Tabs
+        Public Property HeaderPanelTitleLabel As Label
+        Public Property HeaderPanelSubTitleLabel As Label
+        Public Property HeaderPanelUserInfoLabel As Label
+        Public Property AppScreenID As Integer?
+        Public Property Tabs As TabStrip
         Public Property GridTab As Tab
         Public Property Grid As Grid
 

@@ -86,7 +86,7 @@ Namespace DestructionPermit.List
 
             ' Checked before any helper object or view exists; a denied user returns here with
             ' nothing built.
-            If APSV.CurrentUser.SecurityContext.GetPermissionType(ScreenTitle) = PermissionType.AccessDenied Then
+            If WFSV.CurrentUser.SecurityContext.GetPermissionType(ScreenTitle) = PermissionType.AccessDenied Then
                 AccessDenied($"User has Access Denied permission for {ScreenTitle} Security Group")
                 Exit Sub
 
@@ -166,12 +166,12 @@ Namespace DestructionPermit.List
             Grid_DATA.CacheItem = Nothing
             Fields.Grid.Clear
             Fields.Tabs.SuspendDrawing
-            Fields.Filters.SuspendDrawing
+            ' Fields.Filters.SuspendDrawing -- this list has no filter panel, only the Tabs above.
 
             ' Events raised while the grid is filled during this Refresh are suppressed.
-            SuppressEvents = True
+            WFSV.IsSuppressEvents = True
             Refresh()
-            SuppressEvents = False
+            WFSV.IsSuppressEvents = False
 
             IsInitialised = True
 

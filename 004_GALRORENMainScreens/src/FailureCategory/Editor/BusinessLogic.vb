@@ -81,7 +81,7 @@ Namespace FailureCategory.Editor
                     ' When no item type is selected, the cleaning-check flag is False, so the
                     ' paint repair boxes become read-only on the next RefreshState.
                     If (.ServiceItemTypeID.HasValue) Then
-                        .IsCleaningCheck = CType(ServiceItemType.Get(.ServiceItemTypeID), CacheItem).GetSingleValue(Of Boolean)(DAL.Silos.ServiceItemType.Fields.ISCLEANINGCHECK, True)
+                        .IsCleaningCheck = CType(APSV.DataLayer.ServiceItemType.Get(.ServiceItemTypeID), CacheItem).GetSingleValue(Of Boolean)(DAL.Silos.ServiceItemType.Fields.ISCLEANINGCHECK, True)
                     Else
                         .IsCleaningCheck = False
                     End If

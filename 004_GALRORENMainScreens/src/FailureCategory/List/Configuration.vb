@@ -260,7 +260,7 @@ Namespace FailureCategory.List
         End Sub
 
         Friend Sub SelectFirstFilter()
-            Dim FilterPanel As WinForms.Base.ModalAbstractControl = MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL)
+            Dim FilterPanel As Layout.Panels.LayoutPanel = MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL)
             FilterPanel.SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
         End Sub
 

@@ -81,13 +81,13 @@ Public Class CustomMethods : Inherits RalnoRo.WinForms.Base.CustomMethods
             If .SourceFilePath Is Nothing Then Return New Common.Structures.CustomMethodCancel
 
             ' Upload file
-            Dim storageHelper As New Common.Helpers.BlobStorageHelper(Common.DAL.Constants.Enums.FileStorageGroup.ReportExtracts_Downloads)
+            Dim storageHelper As New Common.Helpers.BlobStorageHelper(Common.DAL.Constants.Enums.RemoteServer.BlobStorage)
             Dim additionalMetaData As New List(Of Common.Helpers.BlobStorageHelper.MetadataItem)
             ' FileSubTypeID must have a value. The metadata stores the enum member's name, not its
             ' number.
             additionalMetaData.Add(New Common.Helpers.BlobStorageHelper.MetadataItem("FileSubType", CType(.FileSubTypeID.Value, Common.DAL.Constants.Enums.FileSubType).ToString))
             ' The blob is named by FileRefID's string, so FileRefID must be set before this point.
-            Dim blobStorageResult As Common.DAL.Models.BlobStorageOutboundResultModel = storageHelper.UploadFile(.FileRefID.ToString(), .SourceFilePath, Nothing, additionalMetaData, False, Nothing)
+            Dim blobStorageResult As Common.Structures.JobHelperResult = storageHelper.UploadFile(.FileRefID.ToString(), .SourceFilePath, Nothing, additionalMetaData, False, Nothing)
             ' Only a critical error fails the save. On a critical error FileRefID is cleared and
             ' the user is asked to retry.
             If blobStorageResult.IsCriticalError Then

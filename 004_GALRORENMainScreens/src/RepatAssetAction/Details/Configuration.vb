@@ -118,7 +118,7 @@ Namespace RepatAssetAction.Details
 				_customMethods.Initialise()
 				' The discard-changes prompt is suppressed because nothing has been edited at this
 				' point.
-				Fields.Tabs.SelectDefaultTab(suppressDiscardChangesMessage:=True)
+				Fields.Tabs.SelectDefaultTab(True)
 
 				_view.Initialise()
 

@@ -45,12 +45,12 @@ Public Class CustomMethods
         UpdateProgress("")
 
         Dim fileName As String = MainFormHelpers.ShowOpenFileDialog("Please select a Repat Assets Action Text file to import",
-                                                                    filter:="Excel Workbook (*.xlsx)|*.xlsx")
+                                                                    extensionList:="Excel Workbook (*.xlsx)|*.xlsx")
         ' Cancelling the dialog returns a cancel result.
         If String.IsNullOrEmpty(fileName) Then Return New CustomMethodCancel
 
         ' The first row is read as data, not headings.
-        Dim importModel As ImportFileModel = New ImportFileModel(fileName, firstRowHasColumnNames:=False, firstDataRow:=1)
+        Dim importModel As ImportFileModel = New ImportFileModel(fileName, headerRowNo:=Nothing, startRowNo:=1)
         ' RowNo, IsValid and ErrorMessage have no source column in the file.
         importModel.AddColumn("RowNo", Nothing, GetType(Integer))
         importModel.AddColumn(ASSETSERIALNO, "Serial No", GetType(String), 25)

@@ -9,7 +9,6 @@ Imports System.IO
 Namespace SalesOrder.Details
 Partial Public Class BusinessLogic
 
-  Inherits GALROREN.Common.Objects.BaseClasses.ScreenBusinessLogic(Of Fields, Configuration)
 
 #Region "--- Internal Methods ---"
 

@@ -336,7 +336,7 @@ Public Class Configuration
       ' Refresh runs again.
       Select Case Fields.Tabs.SelectedTab
         Case "Main"
-          _businessLogic.Main_RefreshControlPermissions()
+          _businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
         Case "SalesOrderLine"
           IsScreenTabFilterRefreshInProgress = True
           ' Filters are reloaded on the first visit to the tab or when the filter data is no
@@ -350,7 +350,7 @@ Public Class Configuration
           ' Exit Sub inside Try still runs Finally, so an abort during the grid load is reported.
           ' The captions, permissions and ResumeDrawing after this point are skipped.
           If IsAbortAndClose Then Exit Sub
-          _businessLogic.SalesOrderLine_RefreshControlPermissions()
+          _businessLogic.SalesOrderLine_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
           SalesOrderLineTab_IsInitialised = True
         Case "SalesOrderTransferLine"
           IsScreenTabFilterRefreshInProgress = True
@@ -360,7 +360,7 @@ Public Class Configuration
           IsScreenTabFilterRefreshInProgress = False
           If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderTransferLineTab(Nothing, Nothing)
           If IsAbortAndClose Then Exit Sub
-          _businessLogic.SalesOrderTransferLine_RefreshControlPermissions()
+          _businessLogic.SalesOrderTransferLine_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
           SalesOrderTransferLineTab_IsInitialised = True
         Case "StockLocation_DeliveryPallet"
           If IsContentShowing Then _businessLogic.RefreshGrids_StockLocation_DeliveryPalletTab(Nothing, Nothing)
@@ -368,9 +368,9 @@ Public Class Configuration
         Case "SalesOrderAssetType"
           If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderAssetTypeTab(Nothing, Nothing)
           If IsAbortAndClose Then Exit Sub
-          _businessLogic.SalesOrderAssetType_RefreshControlPermissions()
+          _businessLogic.SalesOrderAssetType_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
         Case "InvoiceSettings"
-          _businessLogic.InvoiceSettings_RefreshControlPermissions()
+          _businessLogic.InvoiceSettings_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
         Case "SalesOrderFile"
           If IsContentShowing Then _businessLogic.RefreshGrids_SalesOrderFileTab(Nothing, Nothing)
           If IsAbortAndClose Then Exit Sub
@@ -413,7 +413,7 @@ Public Class Configuration
       ' before the error is reported.
       If IsAbortAndClose AndAlso IsNotValidation Then
         DataBinder.IsDirty = False
-        BusinessLogic.Main_RefreshControlPermissions()
+        BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
         MainForm.ScreenCriticalError(Me)
       End If
     End Try

@@ -90,7 +90,7 @@ Namespace SalesOrderLine_BatchDestruction.Details
           ' expand it is highlighted.
           If RalnoRo.WinForms.Base.App.MainForm _
           .ScreenDock _
-          .GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL) _
+          .GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL) _
           .Width = 0 Then
             _cfg.Fields.FilterPanelExpandButton.Highlight()
           Else
@@ -240,7 +240,7 @@ Namespace SalesOrderLine_BatchDestruction.Details
   Public Sub CollapseFilterButton_Click(sender As Object, e As EventArgs)
     App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
     ' Focus moves to the content, since the filter controls are now hidden.
-    _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).Controls(0), True)
+    _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), True)
   End Sub
 #End Region
 
@@ -446,7 +446,7 @@ Namespace SalesOrderLine_BatchDestruction.Details
     
     ' The destroy call reads IsMarkAsInactive.Value, so SetIsMarkAsInactive must succeed first; on
     ' failure nothing is destroyed, the screen is refreshed and False is returned.
-    Dim setResult As ICustomMethodResult = _cfg.CustomMethods.SetIsMarkAsInactive()
+    Dim setResult As ICustomMethodResult = _cfg.CustomMethods.SetIsMarkAsInactive(Nothing, Nothing)
     
     If Not setResult.Success Then
       

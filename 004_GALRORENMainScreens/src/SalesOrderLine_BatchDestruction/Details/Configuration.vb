@@ -211,7 +211,7 @@ Namespace SalesOrderLine_BatchDestruction.Details
             ' Events are suppressed while the grid cache and grid are cleared, so the clearing
             ' does not trigger grid handlers.
             WFSV.IsSuppressEvents = True
-            CacheItems.Grid_DATA.CacheItem = Nothing
+            Grid_DATA.CacheItem = Nothing
             Fields.Grid.Clear()
             WFSV.IsSuppressEvents = False
 

@@ -337,7 +337,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
 
                         If row(.Grid_Columns.SalesOrderLineID) IsNot Nothing Then
 
-                            App.MainForm.OpenScreen(GetType(Screens.SalesOrder.Details.Configuration), New Screens.SalesOrder.Details.SpawnParameters() With {.SalesOrderID = CInt(row(.Grid_Columns.SalesOrderID))})
+                            App.MainForm.OpenScreen(GetType(Screens.SalesOrder.Details.Configuration), New Screens.SalesOrder.Details.SpawnParameters() With {.SalesOrderID = CInt(row(Fields.Grid_Columns.SalesOrderID))})
 
                         End If
 

@@ -200,7 +200,7 @@ Friend Module FILTER_PANEL_DATA
             If ConsignmentClientID_CACHEITEM Is Nothing Then Return False
             ' Or evaluates both conditions, and the item is non-null at this point. An item whose
             ' ExpiryDateTime equals now is already expired.
-            If Not Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) Or ConsignmentClientID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) Or ConsignmentClientID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 ' After clearing, the next call fails at the Nothing test until the item is set
                 ' again.
                 ConsignmentClientID_CACHEITEM = Nothing
@@ -212,7 +212,7 @@ Friend Module FILTER_PANEL_DATA
         ' Client_OwnerList, not Client_SimpleList, backs the owner filter.
         If fields.OwnerClientIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If OwnerClientID_CACHEITEM Is Nothing Then Return False
-            If Not Client_OwnerList.CacheExists(OwnerClientID_CACHEITEM.CacheItemID) Or OwnerClientID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.Client_OwnerList.CacheExists(OwnerClientID_CACHEITEM.CacheItemID) Or OwnerClientID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 OwnerClientID_CACHEITEM = Nothing
                 Return False
             End If
@@ -221,7 +221,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - AssetType_SimpleList - [AssetTypeID]"
         If fields.AssetTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If AssetTypeID_CACHEITEM Is Nothing Then Return False
-            If Not AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or AssetTypeID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or AssetTypeID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 AssetTypeID_CACHEITEM = Nothing
                 Return False
             End If
@@ -230,7 +230,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - AssetModel_SimpleList - [AssetModelID]"
         If fields.AssetModelIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If AssetModelID_CACHEITEM Is Nothing Then Return False
-            If Not AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID) Or AssetModelID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID) Or AssetModelID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 AssetModelID_CACHEITEM = Nothing
                 Return False
             End If
@@ -239,7 +239,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - WorkflowType - [WorkflowTypeID]"
         If fields.WorkflowTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If WorkflowTypeID_CACHEITEM Is Nothing Then Return False
-            If Not WorkflowType.CacheExists(WorkflowTypeID_CACHEITEM.CacheItemID) Or WorkflowTypeID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.WorkflowType.CacheExists(WorkflowTypeID_CACHEITEM.CacheItemID) Or WorkflowTypeID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 WorkflowTypeID_CACHEITEM = Nothing
                 Return False
             End If
@@ -248,7 +248,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - ServiceContract_SimpleList - [ServiceContractID]"
         If fields.ServiceContractIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If ServiceContractID_CACHEITEM Is Nothing Then Return False
-            If Not ServiceContract_SimpleList.CacheExists(ServiceContractID_CACHEITEM.CacheItemID) Or ServiceContractID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.ServiceContract_SimpleList.CacheExists(ServiceContractID_CACHEITEM.CacheItemID) Or ServiceContractID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 ServiceContractID_CACHEITEM = Nothing
                 Return False
             End If
@@ -257,7 +257,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - ModelGroup_SimpleList - [ModelGroupID]"
         If fields.ModelGroupIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If ModelGroupID_CACHEITEM Is Nothing Then Return False
-            If Not ModelGroup_SimpleList.CacheExists(ModelGroupID_CACHEITEM.CacheItemID) Or ModelGroupID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.ModelGroup_SimpleList.CacheExists(ModelGroupID_CACHEITEM.CacheItemID) Or ModelGroupID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 ModelGroupID_CACHEITEM = Nothing
                 Return False
             End If
@@ -266,7 +266,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - Location - [LocationID]"
         If fields.LocationIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If LocationID_CACHEITEM Is Nothing Then Return False
-            If Not Location.CacheExists(LocationID_CACHEITEM.CacheItemID) Or LocationID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.Location.CacheExists(LocationID_CACHEITEM.CacheItemID) Or LocationID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 LocationID_CACHEITEM = Nothing
                 Return False
             End If
@@ -275,7 +275,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - AssetMatchType - [FilterAssetMatchTypeID]"
         If fields.FilterAssetMatchTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If FilterAssetMatchTypeID_CACHEITEM Is Nothing Then Return False
-            If Not AssetMatchType.CacheExists(FilterAssetMatchTypeID_CACHEITEM.CacheItemID) Or FilterAssetMatchTypeID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.AssetMatchType.CacheExists(FilterAssetMatchTypeID_CACHEITEM.CacheItemID) Or FilterAssetMatchTypeID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 FilterAssetMatchTypeID_CACHEITEM = Nothing
                 Return False
             End If
@@ -285,7 +285,7 @@ Friend Module FILTER_PANEL_DATA
         ' Gated on the FilterAssetStatusID combo box but checked against the AssetStatus list.
         If fields.FilterAssetStatusIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If FilterAssetStatusID_CACHEITEM Is Nothing Then Return False
-            If Not AssetStatus.CacheExists(FilterAssetStatusID_CACHEITEM.CacheItemID) Or FilterAssetStatusID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.AssetStatus.CacheExists(FilterAssetStatusID_CACHEITEM.CacheItemID) Or FilterAssetStatusID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 FilterAssetStatusID_CACHEITEM = Nothing
                 Return False
             End If
@@ -294,7 +294,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - ReturnReason - [ReturnReasonID]"
         If fields.ReturnReasonIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If ReturnReasonID_CACHEITEM Is Nothing Then Return False
-            If Not ReturnReason.CacheExists(ReturnReasonID_CACHEITEM.CacheItemID) Or ReturnReasonID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.ReturnReason.CacheExists(ReturnReasonID_CACHEITEM.CacheItemID) Or ReturnReasonID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 ReturnReasonID_CACHEITEM = Nothing
                 Return False
             End If
@@ -322,7 +322,7 @@ Friend Module FILTER_PANEL_DATA
         ' This is the last check. Reaching Return True means every ViewOnly combo box passed.
         If fields.RepatAssetDecisionIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If RepatAssetDecisionID_CACHEITEM Is Nothing Then Return False
-            If Not RepatAssetDecision.CacheExists(RepatAssetDecisionID_CACHEITEM.CacheItemID) Or RepatAssetDecisionID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.RepatAssetDecision.CacheExists(RepatAssetDecisionID_CACHEITEM.CacheItemID) Or RepatAssetDecisionID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 RepatAssetDecisionID_CACHEITEM = Nothing
                 Return False
             End If

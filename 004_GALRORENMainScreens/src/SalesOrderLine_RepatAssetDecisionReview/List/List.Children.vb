@@ -36,7 +36,7 @@ Module FILTER_PANEL_DATA
       ' is assigned.
       If OwnerClientID_CACHEITEM Is Nothing _
       Then Return False _
-      Else If Not Helpers.RENNONOR.DataLayer.Client_OwnerList.CacheExists(OwnerClientID_CACHEITEM.CacheItemID) _
+      Else If Not Helpers.APSV.DataLayer.Client_OwnerList.CacheExists(OwnerClientID_CACHEITEM.CacheItemID) _
       Or (Date.Compare(OwnerClientID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0) Then OwnerClientID_CACHEITEM = Nothing : Return False
     End If
 
@@ -45,7 +45,7 @@ Module FILTER_PANEL_DATA
 
       If AssetTypeID_CACHEITEM Is Nothing _
       Then Return False _
-      Else If Not Helpers.RENNONOR.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) _
+      Else If Not Helpers.APSV.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) _
       Or (Date.Compare(AssetTypeID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0) Then AssetTypeID_CACHEITEM = Nothing : Return False
     End If
 
@@ -54,7 +54,7 @@ Module FILTER_PANEL_DATA
 
       If CompositeRepatAssetDecisionID_CACHEITEM Is Nothing _
       Then Return False _
-      Else If Not Helpers.RENNONOR.DataLayer.RepatAssetDecision.CacheExists(CompositeRepatAssetDecisionID_CACHEITEM.CacheItemID) _
+      Else If Not Helpers.APSV.DataLayer.RepatAssetDecision.CacheExists(CompositeRepatAssetDecisionID_CACHEITEM.CacheItemID) _
       Or (Date.Compare(CompositeRepatAssetDecisionID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0) Then CompositeRepatAssetDecisionID_CACHEITEM = Nothing : Return False
     End If
 
@@ -63,7 +63,7 @@ Module FILTER_PANEL_DATA
 
       If CompositeRepatAssetDecisionByUID_CACHEITEM Is Nothing _
       Then Return False _
-      Else If Not Helpers.RENNONOR.DataLayer.DBUser_SimpleList.CacheExists(CompositeRepatAssetDecisionByUID_CACHEITEM.CacheItemID) _
+      Else If Not Helpers.APSV.DataLayer.DBUser_SimpleList.CacheExists(CompositeRepatAssetDecisionByUID_CACHEITEM.CacheItemID) _
       Or (Date.Compare(CompositeRepatAssetDecisionByUID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0) Then CompositeRepatAssetDecisionByUID_CACHEITEM = Nothing : Return False
     End If
 
@@ -72,7 +72,7 @@ Module FILTER_PANEL_DATA
 
       If AssetModelID_CACHEITEM Is Nothing _
       Then Return False _
-      Else If Not Helpers.RENNONOR.DataLayer.AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID) _
+      Else If Not Helpers.APSV.DataLayer.AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID) _
       Or (Date.Compare(AssetModelID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0) Then AssetModelID_CACHEITEM = Nothing : Return False
     End If
 
@@ -81,7 +81,7 @@ Module FILTER_PANEL_DATA
 
       If LocationID_CACHEITEM Is Nothing _
       Then Return False _
-      Else If Not Helpers.RENNONOR.DataLayer.Location.CacheExists(LocationID_CACHEITEM.CacheItemID) _
+      Else If Not Helpers.APSV.DataLayer.Location.CacheExists(LocationID_CACHEITEM.CacheItemID) _
       Or (Date.Compare(LocationID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0) Then LocationID_CACHEITEM = Nothing : Return False
     End If
 
@@ -90,7 +90,7 @@ Module FILTER_PANEL_DATA
 
       If AssetStatusID_CACHEITEM Is Nothing _
       Then Return False _
-      Else If Not Helpers.RENNONOR.DataLayer.AssetStatus.CacheExists(AssetStatusID_CACHEITEM.CacheItemID) _
+      Else If Not Helpers.APSV.DataLayer.AssetStatus.CacheExists(AssetStatusID_CACHEITEM.CacheItemID) _
       Or (Date.Compare(AssetStatusID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0) Then AssetStatusID_CACHEITEM = Nothing : Return False
     End If
 
@@ -241,7 +241,7 @@ Module Grid_DATA
     ' example, with an expiry of 10:00:00 and a current time of 10:00:00, the entry is dropped.
     ' Because Or does not short-circuit, both CacheExists and the expiry test are always
     ' evaluated.
-    If Not Helpers.RENNONOR.DataLayer.SalesOrderLine_RepatAssetDecisionReviewList.CacheExists(CacheItem.CacheItemID) _
+    If Not Helpers.APSV.DataLayer.SalesOrderLine_RepatAssetDecisionReviewList.CacheExists(CacheItem.CacheItemID) _
     Or (Date.Compare(CacheItem.ExpiryDateTime, Date.Now) <= 0) Then CacheItem = Nothing : Return False
 
     Return True

@@ -51,7 +51,7 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
                     If e.KeyCode = Keys.F4 Then
                         ' A filter column of zero width means the panel is collapsed, so the
                         ' expand button is the one to highlight.
-                        If MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                        If MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                             .Fields.FilterPanelExpandButton.Highlight()
                         Else
                             .Fields.FilterPanelCollapseButton.Highlight()
@@ -234,7 +234,7 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
             MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
             ' Focus moves to the first tab stop in the content panel, so it does not stay in the
             ' collapsed filter panel.
-            _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing).Controls(0), True)
+            _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), True)
         End Sub
 
         ''' <summary>

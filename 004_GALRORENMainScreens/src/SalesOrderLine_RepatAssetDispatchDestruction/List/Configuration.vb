@@ -35,14 +35,14 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
 #Region "Screen"
 
         ''' <summary>
-        ''' .ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).
+        ''' .ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).
         ''' </summary>
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
         Friend ReadOnly Property Screen
             Get
-                Return ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing)
+                Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing)
             End Get
         End Property
 
@@ -237,7 +237,7 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
                         If IsAbortAndClose Then Exit Sub
                 End Select
 
-                ScreenWindow.ScreenPanel.FindPanelById(View.FILTER_PANEL, Nothing).ResetScrollbars()
+                ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
 
                 SelectInitialControl()
 
@@ -366,7 +366,7 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
         Friend Sub SelectFirstFilter()
             ' The search starts after the collapse button, so focus lands on the first tab stop
             ' that follows it in the expanded filter panel.
-            ScreenWindow.ScreenPanel.FindPanelById(View.EXPANDED_FILTER_PANEL, Nothing).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
+            ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, Nothing).SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
 
         End Sub
 
@@ -377,7 +377,7 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
         Friend Sub SetContentPanelVisibility(isVisible As Boolean)
 
             With Fields
-                Dim layoutPanel As Layout.Panels.LayoutPanel = MainForm.ScreenDock.GetLayoutPanel(View.CONTENT_PANEL)
+                Dim layoutPanel As Layout.Panels.LayoutPanel = MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 
                 ' If the content panel is not docked, neither its visibility nor the collapse
                 ' button changes.

@@ -38,7 +38,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
                 End If
                 ' Or evaluates both operands, so ExpiryDateTime is read even when CacheExists is
                 ' False.
-                If Not Client_OwnerInclIndustryList.CacheExists(CompositeOwnerClientID_CACHEITEM.CacheItemID) Or CompositeOwnerClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.Client_OwnerInclIndustryList.CacheExists(CompositeOwnerClientID_CACHEITEM.CacheItemID) Or CompositeOwnerClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                     CompositeOwnerClientID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -48,7 +48,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
                 If (RepatAssetStatusID_CACHEITEM Is Nothing) Then
                     Return False
                 End If
-                If Not RepatAssetStatus.CacheExists(RepatAssetStatusID_CACHEITEM.CacheItemID) Or RepatAssetStatusID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.RepatAssetStatus.CacheExists(RepatAssetStatusID_CACHEITEM.CacheItemID) Or RepatAssetStatusID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                     RepatAssetStatusID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -58,7 +58,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
                 If (ReturnReasonID_CACHEITEM Is Nothing) Then
                     Return False
                 End If
-                If Not ReturnReason.CacheExists(ReturnReasonID_CACHEITEM.CacheItemID) Or ReturnReasonID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.ReturnReason.CacheExists(ReturnReasonID_CACHEITEM.CacheItemID) Or ReturnReasonID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                     ReturnReasonID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -68,7 +68,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
                 If (AssetTypeID_CACHEITEM Is Nothing) Then
                     Return False
                 End If
-                If Not AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or AssetTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or AssetTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                     AssetTypeID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -78,7 +78,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
                 If (ModelGroupID_CACHEITEM Is Nothing) Then
                     Return False
                 End If
-                If Not ModelGroup.CacheExists(ModelGroupID_CACHEITEM.CacheItemID) Or ModelGroupID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.ModelGroup.CacheExists(ModelGroupID_CACHEITEM.CacheItemID) Or ModelGroupID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                     ModelGroupID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -88,7 +88,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
                 If (LocationID_CACHEITEM Is Nothing) Then
                     Return False
                 End If
-                If Not Location.CacheExists(LocationID_CACHEITEM.CacheItemID) Or LocationID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.Location.CacheExists(LocationID_CACHEITEM.CacheItemID) Or LocationID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                     LocationID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -98,7 +98,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
                 If (ConsignmentClientID_CACHEITEM Is Nothing) Then
                     Return False
                 End If
-                If Not Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) Or ConsignmentClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) Or ConsignmentClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                     ConsignmentClientID_CACHEITEM = Nothing
                     Return False
                 End If

@@ -24,7 +24,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
 
             ' Or evaluates both operands, so ExpiryDateTime is read even when CacheExists is
             ' False.
-            If Not SalesOrderLine_RepatList.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= Date.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_RepatList.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= Date.Now Then
                 CacheItem = Nothing
                 Return False
             End If

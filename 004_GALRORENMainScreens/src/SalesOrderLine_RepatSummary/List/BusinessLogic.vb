@@ -197,7 +197,7 @@ Namespace SalesOrderLine_RepatSummary.List
 
 			        If row.Value(.Grid_Columns.CompositeOwnerClientID) Is Nothing Then Exit Sub
 
-			        App.MainForm.OpenScreen(GetType(SalesOrderLine_RepatAssetDispatchDestruction.List.Configuration), New SalesOrderLine_RepatAssetDispatchDestruction.List.SpawnParameters With {.CompositeOwnerClientID = row.Value(.Grid_Columns.CompositeOwnerClientID)}, False)
+			        App.MainForm.OpenScreen(GetType(SalesOrderLine_RepatAssetDispatchDestruction.List.Configuration), New SalesOrderLine_RepatAssetDispatchDestruction.List.SpawnParameters With {.CompositeOwnerClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID)}, False)
 
 			      Case "GRID_VIEWSALESORDERLINE_REPATBREAKDOWNBUTTON"
 
@@ -227,7 +227,7 @@ Namespace SalesOrderLine_RepatSummary.List
 
 			        If row.Value(.Grid_Columns.CompositeOwnerClientID) Is Nothing Then Exit Sub
 
-			        App.MainForm.OpenScreen(GetType(UndoRepatAssetActionImport.Details.Configuration), New UndoRepatAssetActionImport.Details.SpawnParameters With {.ClientID = row.Value(.Grid_Columns.CompositeOwnerClientID)}, False)
+			        App.MainForm.OpenScreen(GetType(UndoRepatAssetActionImport.Details.Configuration), New UndoRepatAssetActionImport.Details.SpawnParameters With {.ClientID = row.Value(Fields.Grid_Columns.CompositeOwnerClientID)}, False)
 
 			      Case "GRID_VIEWSALESORDERLINE_UPDATEOWNERCLIENTBUTTON"
 

@@ -37,8 +37,8 @@ Public Class View
         ' follow.
         layout(0).AddViewColumn(New ViewColumn With {
                                 .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
-                                .BackColor = Global.RalnoRo.WinForms.MAINFORMSV.ApplicationColor,
-                                .ForeColor = Global.RalnoRo.WinForms.MAINFORMSV.ForeColor,
+                                .BackColor = MAINFORMSV.ApplicationColor,
+                                .ForeColor = MAINFORMSV.ForeColor,
                                 .Padding = New System.Windows.Forms.Padding(10, 10, 10, 10)})
         layout(0).ViewColumns(0).AddViewRow(New ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 32})
         layout(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell() With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
@@ -55,8 +55,8 @@ Public Class View
         ' button beside the label.
         layout(1).AddViewColumn(New ViewColumn With {
                                 .Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL,
-                                .BackColor = Global.RalnoRo.WinForms.MAINFORMSV.ApplicationColor,
-                                .ForeColor = Global.RalnoRo.WinForms.MAINFORMSV.ForeColor,
+                                .BackColor = MAINFORMSV.ApplicationColor,
+                                .ForeColor = MAINFORMSV.ForeColor,
                                 .WidthSizeType = SizeType.Absolute,
                                 .Width = 215,
                                 .Padding = New System.Windows.Forms.Padding(5, 0, 0, 10)})
@@ -95,8 +95,8 @@ Public Class View
         ' stay the second column because ViewColumns(1) below refers to it by position.
         layout(1).AddViewColumn(New ViewColumn With {
                                 .Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL,
-                                .BackColor = Global.RalnoRo.WinForms.MAINFORMSV.ApplicationColor,
-                                .ForeColor = Global.RalnoRo.WinForms.MAINFORMSV.ForeColor,
+                                .BackColor = MAINFORMSV.ApplicationColor,
+                                .ForeColor = MAINFORMSV.ForeColor,
                                 .Padding = New System.Windows.Forms.Padding(5, 0, 2, 10),
                                 .WidthSizeType = SizeType.Absolute,
                                 .Width = 0})

@@ -131,7 +131,7 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
               End If
             Next
 
-            If ErrorKeys.Count > 0 Then RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(ErrorMessage:=$"Some row error(s) could not be displayed on the grid as the related grid row no longer exists. The related grid row may have been updated or deleted by another user.{vbCrLf}{vbCrLf}Rows affected:{vbCrLf}{vbCrLf}{String.Join(vbCrLf, ErrorKeys.ToArray)}", IsCritical:=False)
+            If ErrorKeys.Count > 0 Then RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(messagePrompt:=$"Some row error(s) could not be displayed on the grid as the related grid row no longer exists. The related grid row may have been updated or deleted by another user.{vbCrLf}{vbCrLf}Rows affected:{vbCrLf}{vbCrLf}{String.Join(vbCrLf, ErrorKeys.ToArray)}", showExclamation:=False)
 
             'SWITCH ON ERROR BUTTON COLUMN
             If .Grid.ErrorData.Rows.Count > ErrorKeys.Count Then

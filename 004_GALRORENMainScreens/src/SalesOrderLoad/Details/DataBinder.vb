@@ -128,7 +128,7 @@ Public Class DataBinder
             End If
 
             If .SalesOrderLoadID.HasValue Then
-                .TrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of NInt)(DAL.Silos.SalesOrderLoad.Fields.TRAFFICLIGHTID)
+                .TrafficLightID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.SalesOrderLoad.Fields.TRAFFICLIGHTID)
             End If
 
             REM load controls
@@ -162,7 +162,7 @@ Public Class DataBinder
             If Not SCREENDATA.LoadTypeIDComboBox_CACHEITEM.Success Then Throw New ScreenDataException(SCREENDATA.LoadTypeIDComboBox_CACHEITEM)
             ' The combo is initialised with the list before SelectedValue is set on the next line.
             .LoadTypeIDComboBox.Initialize(SCREENDATA.LoadTypeIDComboBox_CACHEITEM.Data, DAL.Silos.LoadType.Fields.LOADTYPEID, DAL.Silos.LoadType.Fields.LOADTYPENAME)
-            If .SalesOrderLoadID.HasValue Then .LoadTypeIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of NInt)(DAL.Silos.SalesOrderLoad.Fields.LOADTYPEID)
+            If .SalesOrderLoadID.HasValue Then .LoadTypeIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.SalesOrderLoad.Fields.LOADTYPEID)
 
             If .SalesOrderLoadID.HasValue Then
                 REM singlevalue text
@@ -181,12 +181,12 @@ Public Class DataBinder
 
             If .SalesOrderLoadID.HasValue Then
                 REM singlevalue datetime
-                .ScheduledCollectionDateDatePicker.Value = SCREENDATA.CacheItem.GetSingleValue(Of NDate)(DAL.Silos.SalesOrderLoad.Fields.SCHEDULEDCOLLECTIONDATE)
+                .ScheduledCollectionDateDatePicker.Value = SCREENDATA.CacheItem.GetSingleValue(Of Date?)(DAL.Silos.SalesOrderLoad.Fields.SCHEDULEDCOLLECTIONDATE)
             End If
 
             If .SalesOrderLoadID.HasValue Then
                 REM singlevalue datetime
-                .ScheduledDeliveryDateDatePicker.Value = SCREENDATA.CacheItem.GetSingleValue(Of NDate)(DAL.Silos.SalesOrderLoad.Fields.SCHEDULEDDELIVERYDATE)
+                .ScheduledDeliveryDateDatePicker.Value = SCREENDATA.CacheItem.GetSingleValue(Of Date?)(DAL.Silos.SalesOrderLoad.Fields.SCHEDULEDDELIVERYDATE)
             End If
 
             If .SalesOrderLoadID.HasValue Then
@@ -206,7 +206,7 @@ Public Class DataBinder
             End If
             ' The stored haulier is selected even when the load type is empty and the haulier list
             ' was not fetched.
-            If .SalesOrderLoadID.HasValue Then .HaulierIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of NInt)(DAL.Silos.SalesOrderLoad.Fields.HAULIERID)
+            If .SalesOrderLoadID.HasValue Then .HaulierIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(DAL.Silos.SalesOrderLoad.Fields.HAULIERID)
 
             WFSV.IsSuppressEvents = False
             ' Values filled in code must not count as user edits.
@@ -264,9 +264,9 @@ Public Class DataBinder
                         For Each rowMainTable As DataRow In .SalesOrderGrid.ErrorData.Rows
                             ' A row with a SalesOrderID is an existing order and replaces its
                             ' matching grid row. A row with no SalesOrderID is a new, unsaved row.
-                            Dim pkValue = rowMainTable.Field(Of NInt)(Fields.SalesOrderGrid_Columns.SalesOrderID.ColumnName)
+                            Dim pkValue = rowMainTable.Field(Of Integer?)(Fields.SalesOrderGrid_Columns.SalesOrderID.ColumnName)
                             If pkValue.HasValue Then
-                                Dim affectedRows = (From row As DataRow In dt.Rows Where row.Field(Of NInt)(Fields.SalesOrderGrid_Columns.SalesOrderID.ColumnName) = pkValue Select row)
+                                Dim affectedRows = (From row As DataRow In dt.Rows Where row.Field(Of Integer?)(Fields.SalesOrderGrid_Columns.SalesOrderID.ColumnName) = pkValue Select row)
                                 If Not affectedRows.Any Then
                                     Dim errorText As String = rowMainTable.Field(Of String)(Fields.SalesOrderGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                                     ' Rows whose order is no longer on the grid are collected with

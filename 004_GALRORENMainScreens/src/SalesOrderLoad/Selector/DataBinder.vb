@@ -33,7 +33,7 @@ Namespace SalesOrderLoad.Selector
                     If .SalesOrderLoadID.HasValue OrElse .SearchTextBox.Value IsNot Nothing OrElse _cfg.IsInitialised OrElse _cfg.IsDisplayOnLoad Then ' BL24
                         '   BL20.2 Check for Results from Search Criteria
                         ' BL25
-                        Grid_DATA.CacheItem = SalesOrderLoad_Search.Get(.SearchTextBox.Value, .Main_IsActiveFilter, .SalesOrderLoadID)
+                        Grid_DATA.CacheItem = APSV.DataLayer.SalesOrderLoad_Search.Get(.SearchTextBox.Value, .Main_IsActiveFilter, .SalesOrderLoadID)
 
                         ' A failed search throws, and both callers' catch blocks turn that into
                         ' abort and close.

@@ -194,7 +194,7 @@ Partial Public Class BusinessLogic
             ' For new rows the asset model list is reloaded for the screen's asset type, bypassing
             ' the cache. Existing rows keep the list already bound.
             If column.ColumnName = Fields.ServiceContractModelGrid_Columns.AssetModelID.ColumnName AndAlso row.Value(Fields.ServiceContractModelGrid_Columns.ServiceContractModelID) Is Nothing Then
-                Dim ci As CacheItem = Helpers.APSV.DataLayer.AssetModel_SimpleList.Get(assetTypeID:=.AssetTypeID, bypassCache:=True)
+                Dim ci As CacheItem = Helpers.APSV.DataLayer.AssetModel_SimpleList.Get(assetTypeID:=.AssetTypeID)
                 ' A failed load throws here; this handler has no catch, so the exception goes to
                 ' the caller.
                 If ci.Success = False Then Throw New ScreenDataException(ci)
@@ -231,7 +231,7 @@ Partial Public Class BusinessLogic
                 If row.Value(Fields.ModelGroupItemGrid_Columns.ClientID) IsNot Nothing Then
                     ' The lookup uses the cache and returns active groups only, filtered by this
                     ' contract and the row's client.
-                    Dim ci As CacheItem = Helpers.APSV.DataLayer.ModelGroup.Get(serviceContractID:=.ServiceContractID, clientID:=row.Value(Fields.ModelGroupItemGrid_Columns.ClientID), bypassCache:=False, activeOnly:=True)
+                    Dim ci As CacheItem = Helpers.APSV.DataLayer.ModelGroup.Get(serviceContractID:=.ServiceContractID, clientID:=row.Value(Fields.ModelGroupItemGrid_Columns.ClientID), IsActive:=True)
                     If ci.Success = False Then Throw New ScreenDataException(ci)
                     .ModelGroupItemGrid.RebindCombo(ci.Data)
                 Else
@@ -253,7 +253,7 @@ Partial Public Class BusinessLogic
         With _cfg.Fields
 
             Select Case buttonName
-                Case Fields.ServiceContractModelGrid_DeleteButton.ButtonName
+                Case Fields.ServiceContractModelGrid_Columns.DeleteButton.ButtonName
 
                     'DO not allow a delete if it does not exist on the database
                     If Not .ServiceContractModelGrid.CurrentRow.IsAdded AndAlso .ServiceContractModelGrid.CurrentRow.Value(Fields.ServiceContractModelGrid_Columns.ServiceContractModelID) Is Nothing Then
@@ -287,7 +287,7 @@ Partial Public Class BusinessLogic
         With _cfg.Fields
 
             Select Case buttonName
-                Case Fields.ModelGroupGrid_DeleteButton.ButtonName
+                Case Fields.ModelGroupGrid_Columns.DeleteButton.ButtonName
 
                     'DO not allow a delete if it does not exist on the database
                     If Not .ModelGroupGrid.CurrentRow.IsAdded AndAlso .ModelGroupGrid.CurrentRow.Value(Fields.ModelGroupGrid_Columns.ModelGroupID) Is Nothing Then
@@ -314,7 +314,7 @@ Partial Public Class BusinessLogic
         With _cfg.Fields
 
             Select Case buttonName
-                Case Fields.ModelGroupItemGrid_DeleteButton.ButtonName
+                Case Fields.ModelGroupItemGrid_Columns.DeleteButton.ButtonName
 
                     'DO not allow a delete if it does not exist on the database
                     If Not .ModelGroupItemGrid.CurrentRow.IsAdded AndAlso .ModelGroupItemGrid.CurrentRow.Value(Fields.ModelGroupItemGrid_Columns.ModelGroupItemID) Is Nothing Then
@@ -341,21 +341,21 @@ Partial Public Class BusinessLogic
         With _cfg.Fields
 
             Select Case buttonName
-                Case Fields.ServiceItemGrid_AddServiceItemFailureCategoryButton.ButtonName
+                Case Fields.ServiceItemGrid_Columns.AddServiceItemFailureCategoryButton.ButtonName
                     ' Rows without a ServiceItemID have not been saved, so no editor is opened for
                     ' them.
                     If row.Value(Fields.ServiceItemGrid_Columns.ServiceItemID) Is Nothing Then Exit Sub
-                    Dim rslt As ScreenResult = MainForm.OpenDialog(Of ServiceItemFailureCategory.Editor.Configuration)(New ServiceItemFailureCategory.Editor.SpawnParameters() With {.ServiceItemID = row.Value(Fields.ServiceItemGrid_Columns.ServiceItemID)})
+                    Dim rslt As ScreenResult = MainForm.OpenDialog(GetType(ServiceItemFailureCategory.Editor.Configuration), New ServiceItemFailureCategory.Editor.SpawnParameters() With {.ServiceItemID = row.Value(Fields.ServiceItemGrid_Columns.ServiceItemID)})
                     ' The screen is refreshed after any result other than Cancel, and also after
                     ' Cancel when the dialog reported a row version check.
                     If rslt.Result <> System.Windows.Forms.DialogResult.Cancel OrElse rslt.HasRowVersionValidation Then _cfg.Refresh()
 
-                Case Fields.ServiceItemGrid_EditServiceItemButton.ButtonName
+                Case Fields.ServiceItemGrid_Columns.EditServiceItemButton.ButtonName
                     If row.Value(Fields.ServiceItemGrid_Columns.ServiceItemID) Is Nothing Then Exit Sub
-                    Dim rslt As ScreenResult = MainForm.OpenDialog(Of ServiceItem.Editor.Configuration)(New ServiceItem.Editor.SpawnParameters() With {.ServiceItemID = row.Value(Fields.ServiceItemGrid_Columns.ServiceItemID)})
+                    Dim rslt As ScreenResult = MainForm.OpenDialog(GetType(ServiceItem.Editor.Configuration), New ServiceItem.Editor.SpawnParameters() With {.ServiceItemID = row.Value(Fields.ServiceItemGrid_Columns.ServiceItemID)})
                     If rslt.Result <> System.Windows.Forms.DialogResult.Cancel OrElse rslt.HasRowVersionValidation Then _cfg.Refresh()
 
-                Case Fields.ServiceItemGrid_DeleteButton.ButtonName
+                Case Fields.ServiceItemGrid_Columns.DeleteButton.ButtonName
 
                     'DO not allow a delete if it does not exist on the database
                     If Not .ServiceItemGrid.CurrentRow.IsAdded AndAlso .ServiceItemGrid.CurrentRow.Value(Fields.ServiceItemGrid_Columns.ServiceItemID) Is Nothing Then
@@ -372,20 +372,20 @@ Partial Public Class BusinessLogic
                     .ServiceItemGrid.IsDirty = True
                     ServiceItemGrid_GridChanged(.ServiceItemGrid, .ServiceItemGrid.CurrentRow)
 
-                Case Fields.ServiceItemGrid_EditServiceItemFailureCategoryButton.ButtonName
+                Case Fields.ServiceItemGrid_Columns.Child.EditServiceItemFailureCategoryButton.ButtonName
                     ' Uses the child failure category ID, so this only opens for a row that has a
                     ' category.
                     If row.Value(Fields.ServiceItemGrid_Columns.Child.ServiceItemFailureCategoryID) Is Nothing Then Exit Sub
-                    Dim rslt As ScreenResult = MainForm.OpenDialog(Of ServiceItemFailureCategory.Editor.Configuration)(New ServiceItemFailureCategory.Editor.SpawnParameters() With {.ServiceItemFailureCategoryID = row.Value(Fields.ServiceItemGrid_Columns.Child.ServiceItemFailureCategoryID)})
+                    Dim rslt As ScreenResult = MainForm.OpenDialog(GetType(ServiceItemFailureCategory.Editor.Configuration), New ServiceItemFailureCategory.Editor.SpawnParameters() With {.ServiceItemFailureCategoryID = row.Value(Fields.ServiceItemGrid_Columns.Child.ServiceItemFailureCategoryID)})
                     If rslt.Result <> System.Windows.Forms.DialogResult.Cancel OrElse rslt.HasRowVersionValidation Then _cfg.Refresh()
 
                 ' Sort buttons are matched by column name, not by button name.
-                Case Fields.ServiceItemGrid_COLUMN_SORTORDERUPBUTTON.ColumnName
+                Case Fields.ServiceItemGrid_Columns.COLUMN_SORTORDERUPBUTTON.ColumnName
                     .ServiceItemGrid.SortUp()
                     ' Validity is recomputed on the clicked row after the sort has moved it.
                     ServiceItemGrid_GridChanged(sender, row)
 
-                Case Fields.ServiceItemGrid_COLUMN_SORTORDERDOWNBUTTON.ColumnName
+                Case Fields.ServiceItemGrid_Columns.COLUMN_SORTORDERDOWNBUTTON.ColumnName
                     .ServiceItemGrid.SortDown()
                     ServiceItemGrid_GridChanged(sender, row)
 
@@ -399,11 +399,11 @@ Partial Public Class BusinessLogic
         With _cfg.Fields
 
             Select Case buttonName
-                Case Fields.ServiceContractFileGrid_ExtOpenFileButton.ButtonName
+                Case Fields.ServiceContractFileGrid_Columns.ExtOpenFileButton.ButtonName
                     ' Opens the attached file from the row's FileRefID.
                     MainFormHelpers.ViewItem(row.Value(Fields.ServiceContractFileGrid_Columns.FileRefID))
 
-                Case Fields.ServiceContractFileGrid_DeleteButton.ButtonName
+                Case Fields.ServiceContractFileGrid_Columns.DeleteButton.ButtonName
 
                     'DO not allow a delete if it does not exist on the database
                     If Not .ServiceContractFileGrid.CurrentRow.IsAdded AndAlso .ServiceContractFileGrid.CurrentRow.Value(Fields.ServiceContractFileGrid_Columns.ServiceContractFileID) Is Nothing Then

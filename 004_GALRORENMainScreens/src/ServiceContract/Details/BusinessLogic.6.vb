@@ -56,7 +56,7 @@ Namespace ServiceContract.Details
                 ' it never blocks a save.
                 If .ServiceContractModelGrid.ControlPermissions.CurrentPermissionType = PermissionType.NO_ACCESS OrElse Me._cfg.Fields.ServiceContractModelGrid.Data Is Nothing Then Return True
 
-                Dim rowsNotValid As Boolean = Me._cfg.Fields.ServiceContractModelGrid.Data.AsEnumerable().Any(Function(row) Not (row.Field(Of Boolean?)(Fields.ServiceContractModelGrid_Columns.COLUMN_ISVALID.ColumnName)))
+                Dim rowsNotValid As Boolean = Me._cfg.Fields.ServiceContractModelGrid.Data.AsEnumerable().Any(Function(row) Not row.Field(Of Boolean?)(Fields.ServiceContractModelGrid_Columns.COLUMN_ISVALID.ColumnName).GetValueOrDefault(True))
 
                 ' The per-row flags may not yet reflect pending edits, so the current row is
                 ' checked again while the grid is dirty.
@@ -101,7 +101,7 @@ Namespace ServiceContract.Details
 
                 If .ModelGroupGrid.ControlPermissions.CurrentPermissionType = PermissionType.NO_ACCESS OrElse Me._cfg.Fields.ModelGroupGrid.Data Is Nothing Then Return True
 
-                Dim rowsNotValid As Boolean = Me._cfg.Fields.ModelGroupGrid.Data.AsEnumerable().Any(Function(row) Not (row.Field(Of Boolean?)(Fields.ModelGroupGrid_Columns.COLUMN_ISVALID.ColumnName)))
+                Dim rowsNotValid As Boolean = Me._cfg.Fields.ModelGroupGrid.Data.AsEnumerable().Any(Function(row) Not row.Field(Of Boolean?)(Fields.ModelGroupGrid_Columns.COLUMN_ISVALID.ColumnName).GetValueOrDefault(True))
 
                 If Not rowsNotValid AndAlso .ModelGroupGrid.IsDirty Then Return Me.ModelGroupGrid_RowIsValid(.ModelGroupGrid.CurrentRow)
 
@@ -140,7 +140,7 @@ Namespace ServiceContract.Details
 
                 If .ModelGroupItemGrid.ControlPermissions.CurrentPermissionType = PermissionType.NO_ACCESS OrElse Me._cfg.Fields.ModelGroupItemGrid.Data Is Nothing Then Return True
 
-                Dim rowsNotValid As Boolean = Me._cfg.Fields.ModelGroupItemGrid.Data.AsEnumerable().Any(Function(row) Not (row.Field(Of Boolean?)(Fields.ModelGroupItemGrid_Columns.COLUMN_ISVALID.ColumnName)))
+                Dim rowsNotValid As Boolean = Me._cfg.Fields.ModelGroupItemGrid.Data.AsEnumerable().Any(Function(row) Not row.Field(Of Boolean?)(Fields.ModelGroupItemGrid_Columns.COLUMN_ISVALID.ColumnName).GetValueOrDefault(True))
 
                 If Not rowsNotValid AndAlso .ModelGroupItemGrid.IsDirty Then Return Me.ModelGroupItemGrid_RowIsValid(.ModelGroupItemGrid.CurrentRow)
 
@@ -178,7 +178,7 @@ Namespace ServiceContract.Details
 
                 If .ServiceItemGrid.ControlPermissions.CurrentPermissionType = PermissionType.NO_ACCESS OrElse Me._cfg.Fields.ServiceItemGrid.Data Is Nothing Then Return True
 
-                Dim rowsNotValid As Boolean = Me._cfg.Fields.ServiceItemGrid.Data.AsEnumerable().Any(Function(row) Not (row.Field(Of Boolean?)(Fields.ServiceItemGrid_Columns.COLUMN_ISVALID.ColumnName)))
+                Dim rowsNotValid As Boolean = Me._cfg.Fields.ServiceItemGrid.Data.AsEnumerable().Any(Function(row) Not row.Field(Of Boolean?)(Fields.ServiceItemGrid_Columns.COLUMN_ISVALID.ColumnName).GetValueOrDefault(True))
 
                 If Not rowsNotValid AndAlso .ServiceItemGrid.IsDirty Then Return Me.ServiceItemGrid_RowIsValid(.ServiceItemGrid.CurrentRow)
 
@@ -213,7 +213,7 @@ Namespace ServiceContract.Details
 
                 If .ServiceContractFileGrid.ControlPermissions.CurrentPermissionType = PermissionType.NO_ACCESS OrElse Me._cfg.Fields.ServiceContractFileGrid.Data Is Nothing Then Return True
 
-                Dim rowsNotValid As Boolean = Me._cfg.Fields.ServiceContractFileGrid.Data.AsEnumerable().Any(Function(row) Not (row.Field(Of Boolean?)(Fields.ServiceContractFileGrid_Columns.COLUMN_ISVALID.ColumnName)))
+                Dim rowsNotValid As Boolean = Me._cfg.Fields.ServiceContractFileGrid.Data.AsEnumerable().Any(Function(row) Not row.Field(Of Boolean?)(Fields.ServiceContractFileGrid_Columns.COLUMN_ISVALID.ColumnName).GetValueOrDefault(True))
 
                 If Not rowsNotValid AndAlso .ServiceContractFileGrid.IsDirty Then Return Me.ServiceContractFileGrid_RowIsValid(.ServiceContractFileGrid.CurrentRow)
 

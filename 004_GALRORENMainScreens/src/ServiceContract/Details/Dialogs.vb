@@ -2,7 +2,7 @@ Imports APSV = GALROREN.Common.Helpers.APSV
 
 Namespace ServiceContract.Details
 
-Partial Public Class Fields : Inherits RalnoRo.WinForms.Interfaces.IFields
+Partial Public Class Fields : Implements RalnoRo.WinForms.Interfaces.IFields
 
 #Region "Dialogs"
     Partial Friend Structure ServiceItemGrid_Columns

@@ -30,7 +30,7 @@ Namespace ServiceContract.List
             With _cfg.Fields
                 ' The new contract is seeded from the current filter selections. A cleared filter
                 ' passes Nothing.
-                Dim spawn = New Editor.SpawnParameters With {.AssetTypeID = .AssetTypeIDFilterComboBox.SelectedValue, .ClientID = .ClientIDFilterComboBox.SelectedValue, .ServiceTypeID = .ServiceTypeIDFilterComboBox.SelectedValue}
+                Dim spawn = New Editor.SpawnParameters With {.AssetTypeID = _cfg.Fields.AssetTypeIDFilterComboBox.SelectedValue, .ClientID = _cfg.Fields.ClientIDFilterComboBox.SelectedValue, .ServiceTypeID = _cfg.Fields.ServiceTypeIDFilterComboBox.SelectedValue}
                 Dim result = App.MainForm.OpenDialog(GetType(Editor.Configuration), spawn)
 
 

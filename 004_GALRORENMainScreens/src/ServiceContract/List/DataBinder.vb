@@ -146,7 +146,7 @@ Namespace ServiceContract.List
 
             FILTER_PANEL_DATA.ClientID_CACHEITEM = APSV.DataLayer.Client_SimpleList.Get()
             If Not FILTER_PANEL_DATA.ClientID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.ClientID_CACHEITEM)
-            f.ClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientID_CACHEITEM.Data, Silos.Client_SimpleList.Fields.CLIENTID, Silos.Client_SimpleList.Fields.CLIENTNAME)
+            f.ClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Client_SimpleList.Fields.CLIENTID, GALROREN.Common.DAL.Silos.Client_SimpleList.Fields.CLIENTNAME)
 
             ' Applied only on first load, so a later refresh keeps the user's client choice.
             If Not _cfg.IsInitialised AndAlso _cfg.SpawnParameters.HasSpawnCallValue Then
@@ -155,11 +155,11 @@ Namespace ServiceContract.List
 
             FILTER_PANEL_DATA.ServiceTypeID_CACHEITEM = APSV.DataLayer.ServiceType.Get()
             If Not FILTER_PANEL_DATA.ServiceTypeID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.ServiceTypeID_CACHEITEM)
-            f.ServiceTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ServiceTypeID_CACHEITEM.Data, Silos.ServiceType.Fields.SERVICETYPEID, Silos.ServiceType.Fields.SERVICETYPENAME)
+            f.ServiceTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ServiceTypeID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.ServiceType.Fields.SERVICETYPEID, GALROREN.Common.DAL.Silos.ServiceType.Fields.SERVICETYPENAME)
 
             FILTER_PANEL_DATA.AssetTypeID_CACHEITEM = APSV.DataLayer.AssetType_SimpleList.Get()
             If Not FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM)
-            f.AssetTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Data, Silos.AssetType_SimpleList.Fields.ASSETTYPEID, Silos.AssetType_SimpleList.Fields.ASSETTYPENAME)
+            f.AssetTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.AssetType_SimpleList.Fields.ASSETTYPEID, GALROREN.Common.DAL.Silos.AssetType_SimpleList.Fields.ASSETTYPENAME)
 
             ' On a spawned call the Default and Active boxes keep the False values set during
             ' reset, so an unchecked Active box counts as a filter on its own.

@@ -16,7 +16,7 @@ Module FILTER_PANEL_DATA
       If ClientID_CACHEITEM Is Nothing Then Return False
       ' A stale item is cleared so the next call also fails; the first failing lookup returns
       ' False and later ones go unchecked.
-      If Not Client_SimpleList.CacheExists(ClientID_CACHEITEM.CacheItemID) Or ClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+      If Not GALROREN.Common.Helpers.APSV.DataLayer.Client_SimpleList.CacheExists(ClientID_CACHEITEM.CacheItemID) Or ClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then
         ClientID_CACHEITEM = Nothing
         Return False
       End If
@@ -24,7 +24,7 @@ Module FILTER_PANEL_DATA
 
     If fields.ServiceTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly Then
       If ServiceTypeID_CACHEITEM Is Nothing Then Return False
-      If Not ServiceType.CacheExists(ServiceTypeID_CACHEITEM.CacheItemID) Or ServiceTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+      If Not GALROREN.Common.Helpers.APSV.DataLayer.ServiceType.CacheExists(ServiceTypeID_CACHEITEM.CacheItemID) Or ServiceTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then
         ServiceTypeID_CACHEITEM = Nothing
         Return False
       End If
@@ -32,7 +32,7 @@ Module FILTER_PANEL_DATA
 
     If fields.AssetTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly Then
       If AssetTypeID_CACHEITEM Is Nothing Then Return False
-      If Not AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or AssetTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+      If Not GALROREN.Common.Helpers.APSV.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or AssetTypeID_CACHEITEM.ExpiryDateTime <= Date.Now Then
         AssetTypeID_CACHEITEM = Nothing
         Return False
       End If

@@ -12,7 +12,7 @@ Module Grid_DATA
 
     ' A missing cache entry or an expiry at or before now clears CacheItem, so later checks also
     ' fail until it is replaced.
-    If Not ServiceContract_List.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= Date.Now Then
+    If Not GALROREN.Common.Helpers.APSV.DataLayer.ServiceContract_List.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= Date.Now Then
       CacheItem = Nothing
       Return False
     End If

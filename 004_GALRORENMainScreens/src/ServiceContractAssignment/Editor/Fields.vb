@@ -6,7 +6,7 @@ Namespace ServiceContractAssignment.Editor
 ''' returns.
 ''' </summary>
 Public Class Fields
-    Inherits RalnoRo.WinForms.Interfaces.IFields
+    Implements RalnoRo.WinForms.Interfaces.IFields
 
 #Region "Constructors"
     ''' <summary>

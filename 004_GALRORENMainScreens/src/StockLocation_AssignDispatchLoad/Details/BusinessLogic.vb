@@ -67,14 +67,14 @@ Namespace StockLocation_AssignDispatchLoad.Details
                     ' when the button is Available.
                     If e.KeyCode = Keys.F12 Then
 
-                        If .Fields.Tabs.SelectedTab = Fields.Tabs.MainTab.Name Then
+                        If .Fields.Tabs.SelectedTab = .Fields.MainTab.Name Then
                             _cfg.Fields.MainSaveButton.Select()
                         End If
 
                     ElseIf e.Alt And e.KeyCode = Keys.S Then
 
                         If .Fields.MainSaveButton.ControlPermissions.CurrentPermissionType = PermissionType.Available Then
-                            If .Fields.Tabs.SelectedTab = Fields.Tabs.MainTab.Name Then
+                            If .Fields.Tabs.SelectedTab = .Fields.MainTab.Name Then
                                 .Fields.MainSaveButton.Select()
                                 .BusinessLogic.MainSaveButton_Click(Nothing, Nothing)
                             End If
@@ -82,14 +82,14 @@ Namespace StockLocation_AssignDispatchLoad.Details
 
                     ElseIf e.KeyCode = Keys.F11 Then
 
-                        If .Fields.Tabs.SelectedTab = Fields.Tabs.MainTab.Name Then
+                        If .Fields.Tabs.SelectedTab = .Fields.MainTab.Name Then
                             _cfg.Fields.MainCancelButton.Select()
                         End If
 
                     ElseIf e.Alt And e.KeyCode = Keys.C Then
 
                         If .Fields.MainCancelButton.ControlPermissions.CurrentPermissionType = PermissionType.Available Then
-                            If .Fields.Tabs.SelectedTab = Fields.Tabs.MainTab.Name Then
+                            If .Fields.Tabs.SelectedTab = .Fields.MainTab.Name Then
                                 .Fields.MainCancelButton.Select()
                                 .BusinessLogic.CancelButton_Click(Nothing, Nothing)
                             End If
@@ -100,7 +100,7 @@ Namespace StockLocation_AssignDispatchLoad.Details
                         ' A filter column width of 0 means the panel is collapsed, so F4
                         ' highlights the expand button. Otherwise it highlights the collapse
                         ' button.
-                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                        If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                             _cfg.Fields.FilterPanelExpandButton.Highlight()
                         Else
                             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -310,7 +310,7 @@ Namespace StockLocation_AssignDispatchLoad.Details
         Sub CollapseFilterButton_Click(sender As Object, e As EventArgs)
             App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
             'SELECT NEXT CONTROL
-            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
+            _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
 
         End Sub
 

@@ -6,7 +6,7 @@ Module Asset_DispatchPalletGrid_DATA
 
     If IsNothing(CacheItem) = True Then
       Return False
-    ElseIf GALROREN.Common.Helpers.APSV.DataLayer.Asset_DispatchPalletList.CacheExists(CacheItemId:=CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then
+    ElseIf GALROREN.Common.Helpers.APSV.DataLayer.Asset_DispatchPalletList.CacheExists(CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then
       ' The item is stale if it has been removed from the data-layer cache or its expiry has
       ' passed. Either way it is dropped here.
       CacheItem = Nothing

@@ -6,7 +6,7 @@ Module Movement_DispatchPalletGrid_DATA
 
     If IsNothing(CacheItem) = True Then
       Return False
-    ElseIf GALROREN.Common.Helpers.APSV.DataLayer.Movement_DispatchPalletList.CacheExists(CacheItemId:=CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then
+    ElseIf GALROREN.Common.Helpers.APSV.DataLayer.Movement_DispatchPalletList.CacheExists(CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then
       ' Or evaluates both sides, so CacheExists is called even when the expiry has already passed.
       CacheItem = Nothing
       Return False

@@ -12,11 +12,11 @@ Module SCREENDATA
     If IsNothing(CacheItem) = True Then
       Return False
 
-    ElseIf GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchPallet.CacheExists(CacheItemId:=CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then
+    ElseIf GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchPallet.CacheExists(CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then
       CacheItem = Nothing
       Return False
 
-    ElseIf DispatchLoadIDComboBox_CACHEITEM IsNot Nothing AndAlso (GALROREN.Common.Helpers.APSV.DataLayer.DispatchLoad_SimpleList.CacheExists(CacheItemId:=DispatchLoadIDComboBox_CACHEITEM.CacheItemID) = False Or DispatchLoadIDComboBox_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+    ElseIf DispatchLoadIDComboBox_CACHEITEM IsNot Nothing AndAlso (GALROREN.Common.Helpers.APSV.DataLayer.DispatchLoad_SimpleList.CacheExists(DispatchLoadIDComboBox_CACHEITEM.CacheItemID) = False Or DispatchLoadIDComboBox_CACHEITEM.ExpiryDateTime <= Date.Now) Then
       ' A combo box item of Nothing does not fail validation. Only a stale one is cleared and
       ' reported.
       DispatchLoadIDComboBox_CACHEITEM = Nothing

@@ -6,7 +6,7 @@ Module StockLocationMovementGrid_DATA
 
     If CacheItem Is Nothing Then
         Return False
-    ElseIf GALROREN.Common.Helpers.APSV.DataLayer.StockLocationMovement_ItemStockLocationList.CacheExists(CacheItemId:=CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then
+    ElseIf GALROREN.Common.Helpers.APSV.DataLayer.StockLocationMovement_ItemStockLocationList.CacheExists(CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then
         ' An expiry equal to the current time already counts as stale. Reuse needs the entry
         ' present and its expiry still ahead.
         CacheItem = Nothing

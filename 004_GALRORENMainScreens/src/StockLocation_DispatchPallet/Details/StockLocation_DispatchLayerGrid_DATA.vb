@@ -6,7 +6,7 @@ Module StockLocation_DispatchLayerGrid_DATA
 
     If IsNothing(CacheItem) = True Then
       Return False
-    ElseIf GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchLayerList.CacheExists(CacheItemId:=CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then
+    ElseIf GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchLayerList.CacheExists(CacheItem.CacheItemID) = False Or CacheItem.ExpiryDateTime <= Date.Now Then
       ' The entry is gone from the data-layer cache or has expired. Clearing it makes later calls
       ' return False at the first check.
       CacheItem = Nothing

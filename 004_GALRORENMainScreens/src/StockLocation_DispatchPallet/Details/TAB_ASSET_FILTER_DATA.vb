@@ -11,7 +11,7 @@ Module TAB_ASSET_FILTER_DATA
     Else
       If DispatchLayerStockLocationID_CACHEITEM Is Nothing Then
         Return False
-      ElseIf (GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchLayerSimpleList.CacheExists(CacheItemId:=DispatchLayerStockLocationID_CACHEITEM.CacheItemID) = False Or DispatchLayerStockLocationID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+      ElseIf (GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_DispatchLayerSimpleList.CacheExists(DispatchLayerStockLocationID_CACHEITEM.CacheItemID) = False Or DispatchLayerStockLocationID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
         ' Clearing the stale item leaves it Nothing, so validation keeps failing until a new item
         ' is assigned.
         DispatchLayerStockLocationID_CACHEITEM = Nothing

@@ -88,10 +88,10 @@ Namespace StockLocation_HandlingUnit.Details
                 }
             )
 
-            _cfg.Fields.Tabs.AddTabToTabDock(NameOf(_cfg.Fields.Tabs.Main), GetMainPanel)
-            _cfg.Fields.Tabs.AddTabToTabDock(NameOf(_cfg.Fields.Tabs.StockLocation_StockCageByHandlingUnit), GetStockLocation_StockCageByHandlingUnitPanel)
-            _cfg.Fields.Tabs.AddTabToTabDock(NameOf(_cfg.Fields.Tabs.StockLocationMovement_HandlingUnitStockCage), GetStockLocationMovement_HandlingUnitStockCagePanel)
-            _cfg.Fields.Tabs.AddTabToTabDock(NameOf(_cfg.Fields.Tabs.StockLocationMovement_HandlingUnit), GetStockLocationMovement_HandlingUnitPanel)
+            _cfg.Fields.Tabs.AddTabToTabDock("Main", GetMainPanel)
+            _cfg.Fields.Tabs.AddTabToTabDock("StockLocation_StockCageByHandlingUnit", GetStockLocation_StockCageByHandlingUnitPanel)
+            _cfg.Fields.Tabs.AddTabToTabDock("StockLocationMovement_HandlingUnitStockCage", GetStockLocationMovement_HandlingUnitStockCagePanel)
+            _cfg.Fields.Tabs.AddTabToTabDock("StockLocationMovement_HandlingUnit", GetStockLocationMovement_HandlingUnitPanel)
 
             viewSections(1).ViewColumns(0).AddViewRow(New RalnoRo.WinForms.Layout.Views.ViewRow With {
                                                         .ViewCells = New List(Of RalnoRo.WinForms.Layout.Views.ViewCell) From {

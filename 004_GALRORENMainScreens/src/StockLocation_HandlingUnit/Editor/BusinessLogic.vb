@@ -98,7 +98,7 @@ Namespace StockLocation_HandlingUnit.Editor
                     ' Without an ID the name is cleared, so a name from an earlier ID is not left
                     ' showing.
                     If .ConsignmentClientID.HasValue Then
-                        .ConsignmentClientNameTextBox.Value = Common.Helpers.APSV.DataLayer.Client.Get(.ConsignmentClientID).GetSingleValue(Common.DAL.Silos.Client.Fields.CLIENTNAME)
+                        .ConsignmentClientNameTextBox.Value = Common.Helpers.APSV.DataLayer.Client.Get(.ConsignmentClientID).GetSingleValue(Of String)(Common.DAL.Silos.Client.Fields.CLIENTNAME)
                     Else
                         .ConsignmentClientNameTextBox.Value = Nothing
                     End If
@@ -119,7 +119,7 @@ Namespace StockLocation_HandlingUnit.Editor
             Try
                 With _cfg.Fields
                     If .LocationID.HasValue Then
-                        .LocationNameTextBox.Value = Common.Helpers.APSV.DataLayer.Location.Get(.LocationID).GetSingleValue(Common.DAL.Silos.Location.Fields.LOCATIONNAME)
+                        .LocationNameTextBox.Value = Common.Helpers.APSV.DataLayer.Location.Get(.LocationID).GetSingleValue(Of String)(Common.DAL.Silos.Location.Fields.LOCATIONNAME)
                     Else
                         .LocationNameTextBox.Value = Nothing
                     End If
@@ -140,7 +140,7 @@ Namespace StockLocation_HandlingUnit.Editor
             Try
                 With _cfg.Fields
                     If .ParentStockLocationID.HasValue Then
-                        .ParentStockLocationNameTextBox.Value = Common.Helpers.APSV.DataLayer.StockLocation_SimpleList.Get(.ParentStockLocationID).GetSingleValue(Common.DAL.Silos.StockLocation_SimpleList.Fields.STOCKLOCATIONNAME)
+                        .ParentStockLocationNameTextBox.Value = Common.Helpers.APSV.DataLayer.StockLocation_SimpleList.Get(.ParentStockLocationID).GetSingleValue(Of String)(Common.DAL.Silos.StockLocation_SimpleList.Fields.STOCKLOCATIONNAME)
                     Else
                         .ParentStockLocationNameTextBox.Value = Nothing
                     End If

@@ -9,7 +9,7 @@ Module SCREENDATA
 
     If (CacheItem Is Nothing) Then
       Return (False)
-    ElseIf ((Not GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_HandlingUnit.CacheExists(CacheItemID:=CacheItem.CacheItemID)) OrElse (CacheItem.ExpiryDateTime <= Date.Now)) Then
+    ElseIf ((Not GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_HandlingUnit.CacheExists(CacheItem.CacheItemID)) OrElse (CacheItem.ExpiryDateTime <= Date.Now)) Then
       ' Clearing it makes later calls fail at the Nothing check without a new lookup. An expiry
       ' equal to now counts as expired.
       CacheItem = Nothing

@@ -31,8 +31,8 @@ Namespace StockLocation_HandlingUnit.Editor
             
             Sections(0).AddViewColumn(New ViewColumn With {
                 .Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL,
-               .BackColor = Screens.MAINFORMSV.ApplicationColor,
-               .ForeColor = Screens.MAINFORMSV.ForeColor,
+               .BackColor = MAINFORMSV.ApplicationColor,
+               .ForeColor = MAINFORMSV.ForeColor,
                .Padding = New Padding(10, 10, 10, 10)
             })
             

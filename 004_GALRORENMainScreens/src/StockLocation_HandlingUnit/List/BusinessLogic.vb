@@ -120,9 +120,9 @@ Public Class BusinessLogic
                     ' A zero-width expanded filter column means the panel is collapsed, so F4
                     ' points to the expand button, and otherwise to collapse.
                     If RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
-                        CType(_cfg.Fields.FilterPanelExpandButton, RalnoRo.WinForms.Controls.Buttons.ExpandButton).Highlight()
+                        _cfg.Fields.FilterPanelExpandButton.Highlight()
                     Else
-                        CType(_cfg.Fields.FilterPanelCollapseButton, RalnoRo.WinForms.Controls.Buttons.CollapseButton).Highlight()
+                        _cfg.Fields.FilterPanelCollapseButton.Highlight()
                     End If
                     Return
                 End If
@@ -135,7 +135,7 @@ Public Class BusinessLogic
                             ' Focus moves to the button as it would on a click. The handler
                             ' ignores its sender and arguments, so Nothing is passed.
                             .FilterPanelFilterButton.Select()
-                            .BusinessLogic.FilterButton_Click(Nothing, Nothing)
+                            _cfg.BusinessLogic.FilterButton_Click(Nothing, Nothing)
                         End If
                     End With
                     Return
@@ -145,7 +145,7 @@ Public Class BusinessLogic
                     With .Fields
                         If .FilterPanelClearButton.ControlPermissions.CurrentPermissionType = PermissionType.Allow Then
                             .FilterPanelClearButton.Select()
-                            .BusinessLogic.ClearFilterButton_Click(Nothing, Nothing)
+                            _cfg.BusinessLogic.ClearFilterButton_Click(Nothing, Nothing)
                         End If
                     End With
                     Return
@@ -184,12 +184,12 @@ Public Class BusinessLogic
         Dim LFV = _cfg.Fields
 
         Select Case buttonName
-            Case Fields.Grid_Columns.EditStockLocation_HandlingUnitButton.Key
+            Case Fields.Grid_Columns.EditStockLocation_HandlingUnitButton.Name
                 ' Rows without a StockLocationID are ignored, since both details and move need
                 ' one.
                 If row.Value(Fields.Grid_Columns.StockLocationID) Is Nothing Then Return
                 App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.StockLocation_HandlingUnit.Details.Configuration), New GALROREN.Main.Screens.StockLocation_HandlingUnit.Details.SpawnParameters With {.StockLocationID = row.Value(Fields.Grid_Columns.StockLocationID)})
-            Case Fields.Grid_Columns.PrintLabelButton.Key
+            Case GRID_PRINTLABELBUTTON
 
                 Try
                     _cfg.CustomMethodResult = _cfg.CustomMethods.Grid_PrintLabelButton_Click(sender, row)
@@ -199,7 +199,7 @@ Public Class BusinessLogic
                     Return
                 End Try
 
-            Case Fields.Grid_Columns.EditStockLocation_MoveButton.Key
+            Case GRID_EDITSTOCKLOCATION_MOVEBUTTON
                 If row.Value(Fields.Grid_Columns.StockLocationID) Is Nothing Then Return
                 App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.StockLocation_Move.Editor.Configuration), New GALROREN.Main.Screens.StockLocation_Move.Editor.SpawnParameters With {.StockLocationID = row.Value(Fields.Grid_Columns.StockLocationID)})
                 ' The list refreshes whatever the move dialog returns, including Cancel.
@@ -214,7 +214,7 @@ Public Class BusinessLogic
         ' only when the edit button is neither a data action nor modal.
         If Fields.Grid_Columns.EditStockLocation_HandlingUnitButton.ControlPermissions.CurrentPermissionType = PermissionType.Allow OrElse Fields.Grid_Columns.EditStockLocation_HandlingUnitButton.ControlPermissions.CurrentPermissionType = PermissionType.ReadOnly AndAlso
            Not Fields.Grid_Columns.EditStockLocation_HandlingUnitButton.IsDataAction AndAlso
-           Not Fields.Grid_Columns.EditStockLocation_HandlingUnitButton.ControlPermissions.IsModal Then Grid_ButtonClick(sender, Fields.Grid_Columns.EditStockLocation_HandlingUnitButton.Key, row)
+           Not Fields.Grid_Columns.EditStockLocation_HandlingUnitButton.ControlPermissions.IsModal Then Grid_ButtonClick(sender, Fields.Grid_Columns.EditStockLocation_HandlingUnitButton.Name, row)
     End Sub
 #End Region
 

@@ -661,7 +661,7 @@ Public Class BusinessLogic
 				' While the tally has events, RefreshGrids_AssetTab does nothing. It is lowered
 				' again before the explicit refresh below, which would otherwise be skipped.
 				_cfg.TabFilterEventTally.Increment()
-				GALROREN.Common.DAL.Silos.StockLocation_StockCage.Asset_StockCageGrid_DATA.CacheItem = Nothing
+				Asset_StockCageGrid_DATA.CacheItem = Nothing
 				_cfg.TabFilterEventTally.Decrement()
 
 				' The grid refresh must come before RefreshState. GetState reads
@@ -1143,7 +1143,7 @@ Public Class BusinessLogic
 			.StockCageAssetStatusNameTextBox.ForeColor = Nothing
 			' Colours are reset to the gray default first, so a status with no traffic light does
 			' not keep the previous colours. Permissions are reapplied afterwards.
-			.StockCageAssetStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(TrafficLightHelper.TrafficLights.Gray)
+			.StockCageAssetStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(DAL.Constants.Enums.TrafficLight.Grey)
 			If .StockCageAssetStatusTrafficLightID.HasValue Then
 				.StockCageAssetStatusNameTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(.StockCageAssetStatusTrafficLightID.Value)
 				.StockCageAssetStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(.StockCageAssetStatusTrafficLightID.Value)
@@ -1151,7 +1151,7 @@ Public Class BusinessLogic
 			.StockCageAssetStatusNameTextBox.ControlPermissions.ApplyPermissionType()
 			'StockLocationStatus
 			.StockLocationStatusNameTextBox.ForeColor = Nothing
-			.StockLocationStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(TrafficLightHelper.TrafficLights.Gray)
+			.StockLocationStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(DAL.Constants.Enums.TrafficLight.Grey)
 			If .TrafficLightID.HasValue Then
 				.StockLocationStatusNameTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(.TrafficLightID.Value)
 				.StockLocationStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(.TrafficLightID.Value)

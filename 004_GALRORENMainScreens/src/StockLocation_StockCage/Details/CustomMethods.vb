@@ -28,7 +28,7 @@ Namespace StockLocation_StockCage.Details
 
       ' assetID and modelID are Nothing, so the call covers every asset in the cage by its name
       ' and location.
-      Dim result = APSV.DataLayer.AssetStorage_Add.Execute(assetID:=Nothing, modelID:=Nothing, [stockLocationName]:=CType(fs.StockLocationNameTextBox.Value, String), locationID:=fs.LocationID)
+      Dim result = APSV.DataLayer.AssetStorage_Add.Execute(StockCageStockLocationName:=CType(fs.StockLocationNameTextBox.Value, String), locationID:=fs.LocationID)
 
       ' On failure the screen is not refreshed and no count is shown.
       If Not result.Success Then
@@ -55,7 +55,7 @@ Namespace StockLocation_StockCage.Details
         Return New Common.Structures.CustomMethodCancel
       End If
 
-      Dim result = APSV.DataLayer.AssetStorage_End.Execute(assetID:=Nothing, modelID:=Nothing, [stockLocationName]:=CType(fs.StockLocationNameTextBox.Value, String), locationID:=fs.LocationID)
+      Dim result = APSV.DataLayer.AssetStorage_End.Execute(StockCageStockLocationName:=CType(fs.StockLocationNameTextBox.Value, String), locationID:=fs.LocationID)
 
       If Not result.Success Then
         Return New Common.Structures.CustomMethodError(result, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Custom\StockLocation_StockCage.Details\CustomMethods.vb", "Asset_AssetStorage_EndButton_Click")

@@ -7,7 +7,7 @@ Imports RalnoRo.WinForms.Controls.Grids
 
 Namespace StockLocation_StockCage.Details
   Partial Public Class Fields
-    Inherits RalnoRo.WinForms.Interfaces.IFields
+    Implements RalnoRo.WinForms.Interfaces.IFields
     ''' <summary>
     ''' LocationNameTextBox is the only text box without a companion label property. Every
     ''' auto-property here starts as Nothing until it is assigned, so reading one earlier gives a

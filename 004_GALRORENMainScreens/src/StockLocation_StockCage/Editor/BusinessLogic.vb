@@ -1652,7 +1652,7 @@ GeneralHelpers.ExactMatch(.IsStockCageRepatriationCheckBox.IsChecked, True)
                 ' without reset-on-save, the screen is reinitialised and refreshed. Reset-on-save
                 ' is handled below and also runs when close-on-save is set.
                 If _cfg.IsCloseOnSave Then
-                    CType(_cfg.DialogForm, EditorForm).DialogResult = DialogResult.OK
+                    CType(_cfg.DialogForm, Form).DialogResult = DialogResult.OK
                 Else
                     If Not _cfg.IsResetOnSave Then
                         _cfg.IsInitialised = False
@@ -1682,8 +1682,8 @@ GeneralHelpers.ExactMatch(.IsStockCageRepatriationCheckBox.IsChecked, True)
 
             Dim formvalue As Fields = _cfg.Fields
 
-            CType(_cfg.DialogForm, EditorForm).DialogResult = DialogResult.Cancel
-            CType(_cfg.DialogForm, EditorForm).Close()
+            CType(_cfg.DialogForm, Form).DialogResult = DialogResult.Cancel
+            CType(_cfg.DialogForm, Form).Close()
 
         End Sub
 

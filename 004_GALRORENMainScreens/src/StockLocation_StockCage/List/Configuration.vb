@@ -302,7 +302,7 @@ Public Class Configuration
 
       Select Case Fields.Tabs.SelectedTab
 
-        Case View.GridTab
+        Case TAB_GRID
           If Me.IsContentShowing Then
             BusinessLogic.RefreshGrids_GridTab(Nothing, Nothing)
           End If

@@ -24,7 +24,7 @@ Namespace StockLocation_StockCage.List
             End If
 
             ' check a cache for this still exists
-            If Not DAL.DAL_Cache.CacheExists(RightsNameList.StockLocation_StockCageList, CacheItem.CacheItemID) Or (CacheItem.ExpiryDateTime <= Date.Now) Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_StockCageList.CacheExists(CacheItem.CacheItemID) Or (CacheItem.ExpiryDateTime <= Date.Now) Then
                 ' Clearing the item means later calls fail at the Nothing check without querying
                 ' the cache again, until a fresh item is assigned.
                 CacheItem = Nothing
@@ -86,7 +86,7 @@ Namespace StockLocation_StockCage.List
                 ' As in Grid_DATA, both sides of Or are evaluated, and an expiry equal to now
                 ' counts as expired. Each combo is checked against its own rights list, so a combo
                 ' and its list must stay paired when edited.
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.StockLocationStatus, FilterStockLocationStatusID_CACHEITEM.CacheItemID) Or (FilterStockLocationStatusID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.StockLocationStatus.CacheExists(FilterStockLocationStatusID_CACHEITEM.CacheItemID) Or (FilterStockLocationStatusID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     FilterStockLocationStatusID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -96,7 +96,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.Location, LocationID_CACHEITEM.CacheItemID) Or (LocationID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.Location.CacheExists(LocationID_CACHEITEM.CacheItemID) Or (LocationID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     LocationID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -106,7 +106,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.StockLocation_StockLocationList, StockLocationStockLocationID_CACHEITEM.CacheItemID) Or (StockLocationStockLocationID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_StockLocationList.CacheExists(StockLocationStockLocationID_CACHEITEM.CacheItemID) Or (StockLocationStockLocationID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     StockLocationStockLocationID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -116,7 +116,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.Client_SimpleList, ConsignmentClientID_CACHEITEM.CacheItemID) Or (ConsignmentClientID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) Or (ConsignmentClientID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     ConsignmentClientID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -126,7 +126,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.Client_OwnerList, StockCageOwnerClientID_CACHEITEM.CacheItemID) Or (StockCageOwnerClientID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.Client_OwnerList.CacheExists(StockCageOwnerClientID_CACHEITEM.CacheItemID) Or (StockCageOwnerClientID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     StockCageOwnerClientID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -136,7 +136,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.ReturnReason, StockCageReturnReasonID_CACHEITEM.CacheItemID) Or (StockCageReturnReasonID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.ReturnReason.CacheExists(StockCageReturnReasonID_CACHEITEM.CacheItemID) Or (StockCageReturnReasonID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     StockCageReturnReasonID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -146,7 +146,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.AssetType_SimpleList, AssetTypeID_CACHEITEM.CacheItemID) Or (AssetTypeID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or (AssetTypeID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     AssetTypeID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -156,7 +156,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.ServiceContract_SimpleList, StockCageServiceContractID_CACHEITEM.CacheItemID) Or (StockCageServiceContractID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.ServiceContract_SimpleList.CacheExists(StockCageServiceContractID_CACHEITEM.CacheItemID) Or (StockCageServiceContractID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     StockCageServiceContractID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -166,7 +166,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.AssetModel_InclUnknown, StockCageAssetModelID_CACHEITEM.CacheItemID) Or (StockCageAssetModelID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.AssetModel_InclUnknown.CacheExists(StockCageAssetModelID_CACHEITEM.CacheItemID) Or (StockCageAssetModelID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     StockCageAssetModelID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -176,7 +176,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.ModelGroup, StockCageModelGroupID_CACHEITEM.CacheItemID) Or (StockCageModelGroupID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.ModelGroup.CacheExists(StockCageModelGroupID_CACHEITEM.CacheItemID) Or (StockCageModelGroupID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     StockCageModelGroupID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -186,7 +186,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.AssetStatus, StockCageAssetStatusID_CACHEITEM.CacheItemID) Or (StockCageAssetStatusID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.AssetStatus.CacheExists(StockCageAssetStatusID_CACHEITEM.CacheItemID) Or (StockCageAssetStatusID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     StockCageAssetStatusID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -196,7 +196,7 @@ Namespace StockLocation_StockCage.List
                     Return False
                 End If
 
-                If Not DAL.DAL_Cache.CacheExists(RightsNameList.FailureCategory_List, StockCageFailureCategoryID_CACHEITEM.CacheItemID) Or (StockCageFailureCategoryID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
+                If Not GALROREN.Common.Helpers.APSV.DataLayer.FailureCategory_List.CacheExists(StockCageFailureCategoryID_CACHEITEM.CacheItemID) Or (StockCageFailureCategoryID_CACHEITEM.ExpiryDateTime <= Date.Now) Then
                     StockCageFailureCategoryID_CACHEITEM = Nothing
                     Return False
                 End If

@@ -22,10 +22,10 @@ Namespace StocktakeStockLocation_StockLocationComplete.Editor
                 ' index it fills.
                 With .Item(0).ViewColumns(0)
                     .AddViewRow(New Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 32})
-                    .Item(0).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
+                    .ViewRows(0).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
 
                     .AddViewRow(New Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 32})
-                    .Item(1).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.HeaderPanelSubTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
+                    .ViewRows(1).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.HeaderPanelSubTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
                 End With
 
                 .Add(New Views.ViewSection())
@@ -53,12 +53,12 @@ Namespace StocktakeStockLocation_StockLocationComplete.Editor
                     .AddViewRow(New Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 200})
                     ' The label is fixed at 150 wide inside the 600-wide column, and only the text
                     ' box is sized by percent.
-                    .Item(0).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.WarningMessageTextBox_Label, .WidthSizeType = SizeType.Absolute, .Width = 150, .Padding = New Padding(0, 0, 0, 6)})
-                    .Item(0).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.WarningMessageTextBox, .WidthSizeType = SizeType.Percent, .Width = 100, .Padding = New Padding(0, 0, 0, 6)})
+                    .ViewRows(0).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.WarningMessageTextBox_Label, .WidthSizeType = SizeType.Absolute, .Width = 150, .Padding = New Padding(0, 0, 0, 6)})
+                    .ViewRows(0).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.WarningMessageTextBox, .WidthSizeType = SizeType.Percent, .Width = 100, .Padding = New Padding(0, 0, 0, 6)})
 
                     .AddViewRow(New Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 29})
                     ' This empty 29-high row keeps space below the warning message.
-                    .Item(1).ViewCells.Add(New Views.ViewCell() With {.WidthSizeType = SizeType.Percent, .Width = 100})
+                    .ViewRows(1).ViewCells.Add(New Views.ViewCell() With {.WidthSizeType = SizeType.Percent, .Width = 100})
                 End With
 
                 ' Height 55 covers the 5-high separator and the 40-high button row plus 10 bottom
@@ -68,14 +68,14 @@ Namespace StocktakeStockLocation_StockLocationComplete.Editor
                     .AddViewColumn(New Views.ViewColumn() With {.Padding = New Padding(5, 0, 5, 10)})
                     With .ViewColumns(0)
                         .AddViewRow(New Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 5})
-                        .Item(0).ViewCells.Add(New Views.ViewCell() With {.Control = New Separator()})
+                        .ViewRows(0).ViewCells.Add(New Views.ViewCell() With {.Control = New Separator()})
 
                         .AddViewRow(New Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 40})
                         ' An empty leading cell sits before the two fixed 100-wide buttons, with
                         ' Cancel placed before Save.
-                        .Item(1).ViewCells.Add(New Views.ViewCell())
-                        .Item(1).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.MainCancelButton, .WidthSizeType = SizeType.Absolute, .Width = 100, .Padding = New Padding(0, 10, 10, 0)})
-                        .Item(1).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.MainSaveButton, .WidthSizeType = SizeType.Absolute, .Width = 100, .Padding = New Padding(0, 10, 0, 0)})
+                        .ViewRows(1).ViewCells.Add(New Views.ViewCell())
+                        .ViewRows(1).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.MainCancelButton, .WidthSizeType = SizeType.Absolute, .Width = 100, .Padding = New Padding(0, 10, 10, 0)})
+                        .ViewRows(1).ViewCells.Add(New Views.ViewCell() With {.Control = _cfg.Fields.MainSaveButton, .WidthSizeType = SizeType.Absolute, .Width = 100, .Padding = New Padding(0, 10, 0, 0)})
                     End With
                 End With
             End With

@@ -41,7 +41,7 @@ Namespace UndoRepatAssetActionImport.Details
             HeaderPanelUserInfoLabel = New Label With {
                 .Caption = String.Format("{0} - {1}", WFSV.CurrentUser.DisplayName, WFSV.CurrentUser.UserRole),
                 .AutoSize = False,
-                .Font = StyleHelper.GetFont(),
+                .Font = StyleHelper.GetFont(8.25),
                 .ForeColor = Color.White,
                 .TextAlignment = ContentAlignment.TopRight
                 }

@@ -258,8 +258,8 @@ Namespace SalesOrder.Details
 	Public Class SpawnParameters
 		Implements ISpawnParameters
 
-		Public Property HasSpawnCallValue As Boolean = False
-		Public Property HasVisibleFilterSpawnCallValue As Boolean = False
+		Public Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+		Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
 		Private _IsSalesOrderLineTab As Boolean? = False
 		Public Property IsSalesOrderLineTab As Boolean?
