@@ -98,6 +98,36 @@ Public Class StartTests
       Dim names = OnUI(form, Function() grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME)).ToList())
       Assert.Contains(name, names)
       Assert.True(OnUI(Of Boolean)(form, Function() grid.Visible AndAlso grid.Width > 0 AndAlso grid.Height > 0))
+
+      ' A manufacturer typed into the grid's blank last row (the name, then Tab) is saved by the screen's
+      ' Save button and shows, with its new ID, once the grid is reloaded.
+      Dim typed = "Typed " & Guid.NewGuid().ToString("N").Substring(0, 8)
+      Dim screen = OnUI(form, Function() CType(CType(CType(form.ScreenDock.DockWindows("GALROREN.Main.Screens.Manufacturer.List.Configuration"), RalnoRo.WinForms.Layout.Screens.ScreenWindow).Configuration, Configuration).Fields, GALROREN.Main.Screens.Manufacturer.List.Fields))
+      Dim nextCell = OnUI(form, Function()
+                   Dim view = Descendants(grid).OfType(Of DataGridView)().First()
+                   view.Focus()
+                   view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME)
+                   view.BeginEdit(True)
+                   view.EditingControl.Text = typed
+                   view.NotifyCurrentCellDirty(True)
+                   ' Tab, as the text box being typed in hands it on
+                   Dim tab = Message.Create(view.EditingControl.Handle, &H100, New IntPtr(Keys.Tab), IntPtr.Zero)
+                   view.EditingControl.PreProcessMessage(tab)
+                   Return view.CurrentCell.OwningColumn.Name
+                 End Function)
+      Assert.Equal(GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERTEXT, nextCell)
+      Assert.True(OnUI(Of Boolean)(form, Function() grid.IsDirty AndAlso screen.GridSaveButton.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Enabled))
+      OnUI(form, Function()
+                   screen.GridSaveButton.ButtonControl.PerformClick()
+                   Return True
+                 End Function)
+      WaitUntil(Function() OnUI(form, Function() grid.Data.AsEnumerable().Any(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME) = typed AndAlso r.Field(Of Integer?)(GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERID).HasValue)), "the typed manufacturer in the reloaded grid")
+      Dim saved = GALROREN.Common.Helpers.APSV.DataLayer.Manufacturer.Get()
+      Assert.True(saved.Success)
+      Assert.Single(saved.Data.AsEnumerable().Where(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME) = typed))
+      ' Saved and clean, the grid takes another new row.
+      Assert.False(OnUI(Of Boolean)(form, Function() grid.IsDirty OrElse App.MainForm.IsModal))
+      Assert.True(OnUI(Of Boolean)(form, Function() Descendants(grid).OfType(Of DataGridView)().First().AllowUserToAddRows))
     Finally
       ' Logged out first, so the window's once-a-minute session check does nothing after the test.
       WFSV.CurrentUser = Nothing

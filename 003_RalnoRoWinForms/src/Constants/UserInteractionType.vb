@@ -114,6 +114,7 @@ Namespace Constants
         ValueChange = ValueChanged
         Abort = Cancel
         CancelChanges = Cancel
+        Clear = Cancel
         Close = Cancel
         Undo = Cancel
         DataBinding = Load

@@ -19,7 +19,7 @@ Namespace Asset.Details
             ' and would throw on Nothing.
             If CacheItem Is Nothing Then
                 Return False
-            ElseIf SalesOrderLine_ByAssetID.CacheExists(CacheItem.CacheItemID) = False _
+            ElseIf APSV.DataLayer.SalesOrderLine_ByAssetID.CacheExists(CacheItem.CacheItemID) = False _
             Or CacheItem.ExpiryDateTime <= Date.Now Then
                 ' Clearing the item makes later calls stop at the Nothing check without asking the
                 ' data layer again. Or evaluates both sides, so CacheExists is still called when
@@ -47,7 +47,7 @@ Namespace Asset.Details
 
             If CacheItem Is Nothing Then
                 Return False
-            ElseIf SalesOrderLine_AuditTrail.CacheExists(CacheItem.CacheItemID) = False _
+            ElseIf APSV.DataLayer.SalesOrderLine_AuditTrail.CacheExists(CacheItem.CacheItemID) = False _
             Or CacheItem.ExpiryDateTime <= Date.Now Then
                 CacheItem = Nothing
                 Return False
@@ -72,7 +72,7 @@ Namespace Asset.Details
 
             If CacheItem Is Nothing Then
                 Return False
-            ElseIf Movement_AssetList.CacheExists(CacheItem.CacheItemID) = False _
+            ElseIf APSV.DataLayer.Movement_AssetList.CacheExists(CacheItem.CacheItemID) = False _
             Or CacheItem.ExpiryDateTime <= Date.Now Then
                 CacheItem = Nothing
                 Return False
@@ -97,7 +97,7 @@ Namespace Asset.Details
 
             If CacheItem Is Nothing Then
                 Return False
-            ElseIf AssetStorage.CacheExists(CacheItem.CacheItemID) = False _
+            ElseIf APSV.DataLayer.AssetStorage.CacheExists(CacheItem.CacheItemID) = False _
             Or CacheItem.ExpiryDateTime <= Date.Now Then
                 CacheItem = Nothing
                 Return False
@@ -130,7 +130,7 @@ Namespace Asset.Details
 
                 If SalesOrderLineID_CACHEITEM Is Nothing Then
                     Return False
-                ElseIf SalesOrderLine_SimpleList.CacheExists(SalesOrderLineID_CACHEITEM.CacheItemID) = False _
+                ElseIf APSV.DataLayer.SalesOrderLine_SimpleList.CacheExists(SalesOrderLineID_CACHEITEM.CacheItemID) = False _
                    Or SalesOrderLineID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                     ' As with the grid modules, a missing or expired item is dropped so the next
                     ' call fails at the Nothing check.
@@ -166,7 +166,7 @@ Namespace Asset.Details
 
                 If SalesOrderLineID_CACHEITEM Is Nothing Then
                     Return False
-                ElseIf SalesOrderLine_SimpleList.CacheExists(SalesOrderLineID_CACHEITEM.CacheItemID) = False _
+                ElseIf APSV.DataLayer.SalesOrderLine_SimpleList.CacheExists(SalesOrderLineID_CACHEITEM.CacheItemID) = False _
                    Or SalesOrderLineID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                     SalesOrderLineID_CACHEITEM = Nothing
                     Return False
@@ -201,7 +201,7 @@ Namespace Asset.Details
 
                 If SalesOrderLineID_CACHEITEM Is Nothing Then
                     Return False
-                ElseIf SalesOrderLine_SimpleList.CacheExists(SalesOrderLineID_CACHEITEM.CacheItemID) = False _
+                ElseIf APSV.DataLayer.SalesOrderLine_SimpleList.CacheExists(SalesOrderLineID_CACHEITEM.CacheItemID) = False _
                    Or SalesOrderLineID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                     SalesOrderLineID_CACHEITEM = Nothing
                     Return False

@@ -23,7 +23,7 @@ Module Grid_DATA
 
         ' Clears the cached item when it is gone from the store or has reached its expiry time, so
         ' the next call returns False on the Nothing check.
-        If (AssetServiceFile.CacheExists(CacheItem.CacheItemID) = False) OrElse
+        If (APSV.DataLayer.AssetServiceFile.CacheExists(CacheItem.CacheItemID) = False) OrElse
             (CacheItem.ExpiryDateTime <= Date.Now) Then
             CacheItem = Nothing
             Return False

@@ -62,7 +62,7 @@ Partial Public Class DataBinder
 
 				'---Then handle inserts/updates.
 
-				For Each changedRow As DataRow In .ModelGroup_RepatAssetGrid.Data.AsEnumerable.Where(Function(cr) cr.Field(Of Boolean?)(Fields.ModelGroup_RepatAssetGrid_Columns.COLUMN_HASCHANGED.ColumnName) = True AndAlso cr.Field(Of Boolean?)(Fields.ModelGroup_RepatAssetGrid_Columns.COLUMN_ISDELETED.ColumnName) <> True).Select(Function(cr) cr)
+				For Each changedRow As DataRow In .ModelGroup_RepatAssetGrid.Data.AsEnumerable.Where(Function(cr) If(cr.Field(Of Boolean?)(Fields.ModelGroup_RepatAssetGrid_Columns.COLUMN_HASCHANGED.ColumnName) = True AndAlso cr.Field(Of Boolean?)(Fields.ModelGroup_RepatAssetGrid_Columns.COLUMN_ISDELETED.ColumnName) <> True, False)).Select(Function(cr) cr)
 
 					' Null flag columns are sent as False through GetValueOrDefault. Null id
 					' columns are passed on as Nothing.
@@ -142,7 +142,7 @@ Partial Public Class DataBinder
 
 				'---Then handle inserts/updates.
 
-				For Each changedRow As DataRow In .ModelGroupItem_RepatAssetGrid.Data.AsEnumerable.Where(Function(cr) cr.Field(Of Boolean?)(Fields.ModelGroupItem_RepatAssetGrid_Columns.COLUMN_HASCHANGED.ColumnName) = True AndAlso cr.Field(Of Boolean?)(Fields.ModelGroupItem_RepatAssetGrid_Columns.COLUMN_ISDELETED.ColumnName) <> True).Select(Function(cr) cr)
+				For Each changedRow As DataRow In .ModelGroupItem_RepatAssetGrid.Data.AsEnumerable.Where(Function(cr) If(cr.Field(Of Boolean?)(Fields.ModelGroupItem_RepatAssetGrid_Columns.COLUMN_HASCHANGED.ColumnName) = True AndAlso cr.Field(Of Boolean?)(Fields.ModelGroupItem_RepatAssetGrid_Columns.COLUMN_ISDELETED.ColumnName) <> True, False)).Select(Function(cr) cr)
 
 					Dim procResult As GALROREN.Common.DAL.Framework.ProcResult = Helpers.APSV.DataLayer.ModelGroupItem.Save(
 											changedRow.Field(Of Integer?)(Silos.ModelGroupItem.Fields.ASSETMODELID),

@@ -70,9 +70,7 @@ Namespace Client.Details
                     ' this is the base data... and is re-populated at the end of a save, rather than
                     ' refreshing the controls directly. So this to store the bese data, so that the control re-population
                     ' works from the same data item as it would have done if they were directly assigned with the silo record data
-                    With SCREENDATA
-                        .CacheItem = cacheItem
-                    End With
+                        SCREENDATA.CacheItem = cacheItem
                 Else
                     ' Every read of SCREENDATA.CacheItem in RefreshControls is guarded by a
                     ' ClientID check, because the cache item is Nothing on this path.

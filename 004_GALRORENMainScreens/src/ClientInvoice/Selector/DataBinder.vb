@@ -28,7 +28,7 @@ Namespace ClientInvoice.Selector
           .Grid.ControlPermissions.RuntimePermissionType = PermissionType.Execute
           ' Outside these cases the grid keeps its current rows and no query runs.
           If .ClientInvoiceID IsNot Nothing OrElse .SearchTextBox.Value IsNot Nothing OrElse _cfg.IsInitialised OrElse _cfg.IsDisplayOnLoad Then
-            Grid_DATA.CacheItem = ClientInvoice_Search.Get(CStr(.SearchTextBox.Value), .Main_ClientIDFilter, .ClientInvoiceID)
+            Grid_DATA.CacheItem = APSV.DataLayer.ClientInvoice_Search.Get(CStr(.SearchTextBox.Value), .Main_ClientIDFilter, .ClientInvoiceID)
             ' A failed fetch becomes a ScreenDataException, which the caller's handler turns into
             ' an abort and close.
             If Not Grid_DATA.CacheItem.Success Then Throw New ScreenDataException(Grid_DATA.CacheItem, False)

@@ -350,7 +350,7 @@ Namespace ClientInvoiceLine.List
                     ' model, asset type, hazard group and smart meter group narrow the list but
                     ' may be Nothing. The non-short-circuit And only tests two values here.
                     If Not .ClientIDFilterComboBox.SelectedValue Is Nothing And Not .InvoiceLineTypeIDFilterComboBox.SelectedValue Is Nothing Then
-                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
+                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = APSV.DataLayer.ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
                         ' A failed load throws ScreenDataException, and the catch below aborts and
                         ' closes the screen.
                         If Not FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM)
@@ -445,7 +445,7 @@ Namespace ClientInvoiceLine.List
                     End If
                     .ClientPriceIDFilterComboBox.SelectedValue = Nothing
                     If Not .ClientIDFilterComboBox.SelectedValue Is Nothing And Not .InvoiceLineTypeIDFilterComboBox.SelectedValue Is Nothing Then
-                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
+                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = APSV.DataLayer.ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
                         If Not FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM)
                         WFSV.IsSuppressEvents = True
                         .ClientPriceIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Data, DAL.Silos.ClientPrice_SimpleList.Fields.CLIENTPRICEID, DAL.Silos.ClientPrice_SimpleList.Fields.CLIENTPRICEREF)
@@ -518,7 +518,7 @@ Namespace ClientInvoiceLine.List
                     ' Nothing and False arguments are passed the same way in both places that load
                     ' this list.
                     If Not .AssetTypeIDFilterComboBox.SelectedValue Is Nothing And Not .HazardousBatteryConsignmentClientIDFilterComboBox.SelectedValue Is Nothing Then
-                        FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = ServiceContract_SimpleList.Get(Nothing, .AssetTypeIDFilterComboBox.SelectedValue, Nothing, .HazardousBatteryConsignmentClientIDFilterComboBox.SelectedValue, False, False)
+                        FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = APSV.DataLayer.ServiceContract_SimpleList.Get(Nothing, .AssetTypeIDFilterComboBox.SelectedValue, Nothing, .HazardousBatteryConsignmentClientIDFilterComboBox.SelectedValue, False, False)
                         If Not FILTER_PANEL_DATA.ServiceContractID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ServiceContractID_CACHEITEM)
                         WFSV.IsSuppressEvents = True
                         .ServiceContractIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ServiceContractID_CACHEITEM.Data, DAL.Silos.ServiceContract_SimpleList.Fields.SERVICECONTRACTID, DAL.Silos.ServiceContract_SimpleList.Fields.SERVICECONTRACTNAME)
@@ -575,7 +575,7 @@ Namespace ClientInvoiceLine.List
                     If Not .AssetTypeIDFilterComboBox.SelectedValue Is Nothing Then
                         ' Models are looked up by asset type only; the first argument is passed as
                         ' Nothing.
-                        FILTER_PANEL_DATA.AssetModelID_CACHEITEM = AssetModel_SimpleList.Get(Nothing, .AssetTypeIDFilterComboBox.SelectedValue)
+                        FILTER_PANEL_DATA.AssetModelID_CACHEITEM = APSV.DataLayer.AssetModel_SimpleList.Get(Nothing, .AssetTypeIDFilterComboBox.SelectedValue)
                         If Not FILTER_PANEL_DATA.AssetModelID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.AssetModelID_CACHEITEM)
                         WFSV.IsSuppressEvents = True
                         .AssetModelIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetModelID_CACHEITEM.Data, DAL.Silos.AssetModel_SimpleList.Fields.ASSETMODELID, DAL.Silos.AssetModel_SimpleList.Fields.ASSETMODELNAME)
@@ -589,7 +589,7 @@ Namespace ClientInvoiceLine.List
                     If Not .ClientIDFilterComboBox.SelectedValue Is Nothing And Not .InvoiceLineTypeIDFilterComboBox.SelectedValue Is Nothing Then
                         ' This reads AssetModelIDFilterComboBox after it was cleared and reloaded
                         ' above, so keep the model step before the price step.
-                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
+                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = APSV.DataLayer.ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
                         If Not FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM)
                         WFSV.IsSuppressEvents = True
                         .ClientPriceIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Data, DAL.Silos.ClientPrice_SimpleList.Fields.CLIENTPRICEID, DAL.Silos.ClientPrice_SimpleList.Fields.CLIENTPRICEREF)
@@ -601,7 +601,7 @@ Namespace ClientInvoiceLine.List
                     End If
                     .ServiceContractIDFilterComboBox.SelectedValue = Nothing
                     If Not .AssetTypeIDFilterComboBox.SelectedValue Is Nothing And Not .HazardousBatteryConsignmentClientIDFilterComboBox.SelectedValue Is Nothing Then
-                        FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = ServiceContract_SimpleList.Get(Nothing, .AssetTypeIDFilterComboBox.SelectedValue, Nothing, .HazardousBatteryConsignmentClientIDFilterComboBox.SelectedValue, False, False)
+                        FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = APSV.DataLayer.ServiceContract_SimpleList.Get(Nothing, .AssetTypeIDFilterComboBox.SelectedValue, Nothing, .HazardousBatteryConsignmentClientIDFilterComboBox.SelectedValue, False, False)
                         If Not FILTER_PANEL_DATA.ServiceContractID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ServiceContractID_CACHEITEM)
                         WFSV.IsSuppressEvents = True
                         .ServiceContractIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ServiceContractID_CACHEITEM.Data, DAL.Silos.ServiceContract_SimpleList.Fields.SERVICECONTRACTID, DAL.Silos.ServiceContract_SimpleList.Fields.SERVICECONTRACTNAME)
@@ -644,7 +644,7 @@ Namespace ClientInvoiceLine.List
                     End If
                     .ClientPriceIDFilterComboBox.SelectedValue = Nothing
                     If Not .ClientIDFilterComboBox.SelectedValue Is Nothing And Not .InvoiceLineTypeIDFilterComboBox.SelectedValue Is Nothing Then
-                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
+                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = APSV.DataLayer.ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
                         If Not FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM)
                         WFSV.IsSuppressEvents = True
                         .ClientPriceIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Data, DAL.Silos.ClientPrice_SimpleList.Fields.CLIENTPRICEID, DAL.Silos.ClientPrice_SimpleList.Fields.CLIENTPRICEREF)
@@ -683,7 +683,7 @@ Namespace ClientInvoiceLine.List
                     End If
                     .ClientPriceIDFilterComboBox.SelectedValue = Nothing
                     If Not .ClientIDFilterComboBox.SelectedValue Is Nothing And Not .InvoiceLineTypeIDFilterComboBox.SelectedValue Is Nothing Then
-                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
+                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = APSV.DataLayer.ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
                         If Not FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM)
                         WFSV.IsSuppressEvents = True
                         .ClientPriceIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Data, DAL.Silos.ClientPrice_SimpleList.Fields.CLIENTPRICEID, DAL.Silos.ClientPrice_SimpleList.Fields.CLIENTPRICEREF)
@@ -722,7 +722,7 @@ Namespace ClientInvoiceLine.List
                     End If
                     .ClientPriceIDFilterComboBox.SelectedValue = Nothing
                     If Not .ClientIDFilterComboBox.SelectedValue Is Nothing And Not .InvoiceLineTypeIDFilterComboBox.SelectedValue Is Nothing Then
-                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
+                        FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = APSV.DataLayer.ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
                         If Not FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM)
                         WFSV.IsSuppressEvents = True
                         .ClientPriceIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Data, DAL.Silos.ClientPrice_SimpleList.Fields.CLIENTPRICEID, DAL.Silos.ClientPrice_SimpleList.Fields.CLIENTPRICEREF)

@@ -104,7 +104,7 @@ Namespace ClientInvoiceLine.List
                                     ' The text is cut from its first "*", so the error text is
                                     ' expected to contain one. For example, "Save failed * Price
                                     ' missing" is listed as "* Price missing".
-                                    errorList.Add($"{Fields.Grid_Columns.ClientInvoiceLineID.ColumnName}: {clientInvoiceLineID}{Constants.vbCrLf}{errorText.Substring(errorText.IndexOf("*"c))}{Constants.vbCrLf}" & "")
+                                    errorList.Add($"{Fields.Grid_Columns.ClientInvoiceLineID.ColumnName}: {clientInvoiceLineID}{vbCrLf}{errorText.Substring(errorText.IndexOf("*"c))}{Constants.vbCrLf}" & "")
                                 Else
                                     ' Only the first matching row is used. Its loaded values are
                                     ' replaced by the error row's values, so the user's unsaved
@@ -238,7 +238,7 @@ Namespace ClientInvoiceLine.List
 
                                 If matched.Any = False Then
                                     Dim errorText = errorRow.Field(Of String)(Fields.ClientInvoiceLine_ExportGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
-                                    errorList.Add($"{Fields.ClientInvoiceLine_ExportGrid_Columns.ClientPriceID.ColumnName}: {ClientPriceID}{Constants.vbCrLf}{errorText.Substring(errorText.IndexOf("*"c))}{Constants.vbCrLf}" & "")
+                                    errorList.Add($"{Fields.ClientInvoiceLine_ExportGrid_Columns.ClientPriceID.ColumnName}: {ClientPriceID}{vbCrLf}{errorText.Substring(errorText.IndexOf("*"c))}{Constants.vbCrLf}" & "")
                                 Else
                                     dt.Rows(dt.Rows.IndexOf(matched(0))).ItemArray = errorRow.ItemArray
                                 End If
@@ -329,7 +329,7 @@ Namespace ClientInvoiceLine.List
 
                 FILTER_PANEL_DATA.ClientID_CACHEITEM = DataLayer.Client_SimpleList.Get(, , , , , , , , , )
                 If Not FILTER_PANEL_DATA.ClientID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientID_CACHEITEM)
-                .ClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientID_CACHEITEM.Data, DataLayer.Client_SimpleList.Fields.ClientID, DataLayer.Client_SimpleList.Fields.ClientName)
+                .ClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Client_SimpleList.Fields.ClientID, GALROREN.Common.DAL.Silos.Client_SimpleList.Fields.ClientName)
                 ' Spawn values apply only on the first pass and only when the screen was opened
                 ' with them. A spawned value then overrides the reset above.
                 If Not _cfg.IsInitialised Then
@@ -340,7 +340,7 @@ Namespace ClientInvoiceLine.List
 
                 FILTER_PANEL_DATA.InvoiceLineTypeID_CACHEITEM = DataLayer.InvoiceLineType_SimpleList.Get()
                 If Not FILTER_PANEL_DATA.InvoiceLineTypeID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.InvoiceLineTypeID_CACHEITEM)
-                .InvoiceLineTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.InvoiceLineTypeID_CACHEITEM.Data, DataLayer.InvoiceLineType_SimpleList.Fields.InvoiceLineTypeID, DataLayer.InvoiceLineType_SimpleList.Fields.InvoiceLineTypeName)
+                .InvoiceLineTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.InvoiceLineTypeID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.InvoiceLineType_SimpleList.Fields.InvoiceLineTypeID, GALROREN.Common.DAL.Silos.InvoiceLineType_SimpleList.Fields.InvoiceLineTypeName)
                 If Not _cfg.IsInitialised Then
                     If _cfg.SpawnParameters.HasSpawnCallValue Then
                         .InvoiceLineTypeIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.InvoiceLineTypeID
@@ -357,7 +357,7 @@ Namespace ClientInvoiceLine.List
                 ' The same client list is fetched separately for this second combo box.
                 FILTER_PANEL_DATA.HazardousBatteryConsignmentClientID_CACHEITEM = DataLayer.Client_SimpleList.Get(, , , , , , , , , )
                 If Not FILTER_PANEL_DATA.HazardousBatteryConsignmentClientID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.HazardousBatteryConsignmentClientID_CACHEITEM)
-                .HazardousBatteryConsignmentClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.HazardousBatteryConsignmentClientID_CACHEITEM.Data, DataLayer.Client_SimpleList.Fields.ClientID, DataLayer.Client_SimpleList.Fields.ClientName)
+                .HazardousBatteryConsignmentClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.HazardousBatteryConsignmentClientID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Client_SimpleList.Fields.ClientID, GALROREN.Common.DAL.Silos.Client_SimpleList.Fields.ClientName)
                 If Not _cfg.IsInitialised Then
                     If _cfg.SpawnParameters.HasSpawnCallValue Then
                         .HazardousBatteryConsignmentClientIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.HazardousBatteryConsignmentClientID
@@ -366,7 +366,7 @@ Namespace ClientInvoiceLine.List
 
                 FILTER_PANEL_DATA.AssetTypeID_CACHEITEM = DataLayer.AssetType_SimpleList.Get(, )
                 If Not FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM)
-                .AssetTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Data, DataLayer.AssetType_SimpleList.Fields.AssetTypeID, DataLayer.AssetType_SimpleList.Fields.AssetTypeName)
+                .AssetTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.AssetType_SimpleList.Fields.AssetTypeID, GALROREN.Common.DAL.Silos.AssetType_SimpleList.Fields.AssetTypeName)
                 If Not _cfg.IsInitialised Then
                     If _cfg.SpawnParameters.HasSpawnCallValue Then
                         .AssetTypeIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.AssetTypeID
@@ -375,7 +375,7 @@ Namespace ClientInvoiceLine.List
 
                 FILTER_PANEL_DATA.SmartMeterGroupID_CACHEITEM = DataLayer.SmartMeterGroup.Get()
                 If Not FILTER_PANEL_DATA.SmartMeterGroupID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.SmartMeterGroupID_CACHEITEM)
-                .SmartMeterGroupIDFilterComboBox.Initialize(FILTER_PANEL_DATA.SmartMeterGroupID_CACHEITEM.Data, DataLayer.SmartMeterGroup.Fields.SmartMeterGroupID, DataLayer.SmartMeterGroup.Fields.SmartMeterGroupName)
+                .SmartMeterGroupIDFilterComboBox.Initialize(FILTER_PANEL_DATA.SmartMeterGroupID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.SmartMeterGroup.Fields.SmartMeterGroupID, GALROREN.Common.DAL.Silos.SmartMeterGroup.Fields.SmartMeterGroupName)
                 If Not _cfg.IsInitialised Then
                     If _cfg.SpawnParameters.HasSpawnCallValue Then
                         .SmartMeterGroupIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.SmartMeterGroupID
@@ -384,7 +384,7 @@ Namespace ClientInvoiceLine.List
 
                 FILTER_PANEL_DATA.HazardGroupID_CACHEITEM = DataLayer.HazardGroup.Get()
                 If Not FILTER_PANEL_DATA.HazardGroupID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.HazardGroupID_CACHEITEM)
-                .HazardGroupIDFilterComboBox.Initialize(FILTER_PANEL_DATA.HazardGroupID_CACHEITEM.Data, DataLayer.HazardGroup.Fields.HazardGroupID, DataLayer.HazardGroup.Fields.HazardGroupName)
+                .HazardGroupIDFilterComboBox.Initialize(FILTER_PANEL_DATA.HazardGroupID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.HazardGroup.Fields.HazardGroupID, GALROREN.Common.DAL.Silos.HazardGroup.Fields.HazardGroupName)
                 If Not _cfg.IsInitialised Then
                     If _cfg.SpawnParameters.HasSpawnCallValue Then
                         .HazardGroupIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.HazardGroupID
@@ -422,7 +422,7 @@ Namespace ClientInvoiceLine.List
                 If .AssetTypeIDFilterComboBox.SelectedValue.HasValue Then
                     FILTER_PANEL_DATA.AssetModelID_CACHEITEM = DataLayer.AssetModel_SimpleList.Get(, .AssetTypeIDFilterComboBox.SelectedValue, False)
                     If Not FILTER_PANEL_DATA.AssetModelID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.AssetModelID_CACHEITEM)
-                    .AssetModelIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetModelID_CACHEITEM.Data, DataLayer.AssetModel_SimpleList.Fields.AssetModelID, DataLayer.AssetModel_SimpleList.Fields.AssetModelName)
+                    .AssetModelIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetModelID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.AssetModel_SimpleList.Fields.AssetModelID, GALROREN.Common.DAL.Silos.AssetModel_SimpleList.Fields.AssetModelName)
                     If Not _cfg.IsInitialised Then
                         If _cfg.SpawnParameters.HasSpawnCallValue Then
                             .AssetModelIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.AssetModelID
@@ -439,7 +439,7 @@ Namespace ClientInvoiceLine.List
                 If .AssetTypeIDFilterComboBox.SelectedValue.HasValue And .HazardousBatteryConsignmentClientIDFilterComboBox.SelectedValue.HasValue Then
                     FILTER_PANEL_DATA.ServiceContractID_CACHEITEM = DataLayer.ServiceContract_SimpleList.Get(, .AssetTypeIDFilterComboBox.SelectedValue, , .HazardousBatteryConsignmentClientIDFilterComboBox.SelectedValue, False, False, False, False)
                     If Not FILTER_PANEL_DATA.ServiceContractID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ServiceContractID_CACHEITEM)
-                    .ServiceContractIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ServiceContractID_CACHEITEM.Data, DataLayer.ServiceContract_SimpleList.Fields.ServiceContractID, DataLayer.ServiceContract_SimpleList.Fields.ServiceContractName)
+                    .ServiceContractIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ServiceContractID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.ServiceContract_SimpleList.Fields.ServiceContractID, GALROREN.Common.DAL.Silos.ServiceContract_SimpleList.Fields.ServiceContractName)
                     .ServiceContractIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Enabled
                 Else
                     .ServiceContractIDFilterComboBox.SelectedValue = New Integer?
@@ -457,7 +457,7 @@ Namespace ClientInvoiceLine.List
                 If .ClientIDFilterComboBox.SelectedValue.HasValue Then
                     FILTER_PANEL_DATA.ClientInvoiceGroupID_CACHEITEM = DataLayer.ClientInvoiceGroup.Get(.ClientIDFilterComboBox.SelectedValue, False)
                     If Not FILTER_PANEL_DATA.ClientInvoiceGroupID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientInvoiceGroupID_CACHEITEM)
-                    .ClientInvoiceGroupIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientInvoiceGroupID_CACHEITEM.Data, DataLayer.ClientInvoiceGroup.Fields.ClientInvoiceGroupID, DataLayer.ClientInvoiceGroup.Fields.ClientInvoiceGroupName)
+                    .ClientInvoiceGroupIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientInvoiceGroupID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.ClientInvoiceGroup.Fields.ClientInvoiceGroupID, GALROREN.Common.DAL.Silos.ClientInvoiceGroup.Fields.ClientInvoiceGroupName)
                     .ClientInvoiceGroupIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Enabled
                 Else
                     .ClientInvoiceGroupIDFilterComboBox.SelectedValue = New Integer?
@@ -470,7 +470,7 @@ Namespace ClientInvoiceLine.List
                 If .ClientIDFilterComboBox.SelectedValue.HasValue And .InvoiceLineTypeIDFilterComboBox.SelectedValue.HasValue Then
                     FILTER_PANEL_DATA.ClientPriceID_CACHEITEM = DataLayer.ClientPrice_SimpleList.Get(.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeIDFilterComboBox.SelectedValue, .ClientIDFilterComboBox.SelectedValue, .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupIDFilterComboBox.SelectedValue)
                     If Not FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM)
-                    .ClientPriceIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Data, DataLayer.ClientPrice_SimpleList.Fields.ClientPriceID, DataLayer.ClientPrice_SimpleList.Fields.ClientPriceRef)
+                    .ClientPriceIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientPriceID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.ClientPrice_SimpleList.Fields.ClientPriceID, GALROREN.Common.DAL.Silos.ClientPrice_SimpleList.Fields.ClientPriceRef)
                     If Not _cfg.IsInitialised Then
                         If _cfg.SpawnParameters.HasSpawnCallValue Then
                             .ClientPriceIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.ClientPriceID
@@ -609,7 +609,7 @@ Namespace ClientInvoiceLine.List
                     Dim cacheItem = DataLayer.ClientInvoice_Search.Get(, , .ClientInvoiceID)
                     If Not cacheItem.Success Then Throw New ScreenDataException(cacheItem)
                     If Not cacheItem.IsEmpty Then
-                        .ClientInvoiceIDFilterSelector.Value = cacheItem.Data.Rows(0).Field(Of String)(DataLayer.ClientInvoice_Search.Fields.InvoiceRef)
+                        .ClientInvoiceIDFilterSelector.Value = cacheItem.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.ClientInvoice_Search.Fields.InvoiceRef)
                     Else
                         .ClientInvoiceIDFilterSelector.Value = Nothing
                     End If
@@ -629,7 +629,7 @@ Namespace ClientInvoiceLine.List
                     Dim cacheItem = DataLayer.SalesOrder_Search.Get(, , .SalesOrderID, False, False, False, False)
                     If Not cacheItem.Success Then Throw New ScreenDataException(cacheItem)
                     If Not cacheItem.IsEmpty Then
-                        .SalesOrderIDFilterSelector.Value = cacheItem.Data.Rows(0).Field(Of String)(DataLayer.SalesOrder_Search.Fields.SalesOrderFullName)
+                        .SalesOrderIDFilterSelector.Value = cacheItem.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.SalesOrder_Search.Fields.SalesOrderFullName)
                     Else
                         .SalesOrderIDFilterSelector.Value = Nothing
                     End If

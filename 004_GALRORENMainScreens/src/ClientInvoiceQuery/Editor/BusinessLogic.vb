@@ -350,7 +350,7 @@ Namespace ClientInvoiceQuery.Editor
                 Dim success As Boolean = True
 
                 'Put here whatever code you wish to run after the main form has saved.
-                result = ClientInvoice_CalcTotals.Execute(.ClientInvoiceID)
+                result = APSV.DataLayer.ClientInvoice_CalcTotals.Execute(.ClientInvoiceID)
                 If result.Success = False Then
                     success = False
                     If result.IsNotValidation Then MainForm.LogScreenProcResultError(result)

@@ -205,9 +205,9 @@ Namespace DestructionCertificate.Details
     Protected Function GetState() As State
       With _cfg.Fields
         Return New State(add:=Not .DestructionCertificateID.HasValue _
-        , isChild:=.DestructionCertificateID.HasValue _
-        , isSigned:=Common.Helpers.GeneralHelpers.ExactMatch(.IsSigned, False) _
-        , isUnsigned:=Common.Helpers.GeneralHelpers.ExactMatch(.IsUnsigned, False) _
+        , Edit:=.DestructionCertificateID.HasValue _
+        , IsNotSigned:=Common.Helpers.GeneralHelpers.ExactMatch(.IsSigned, False) _
+        , IsNotUnSigned:=Common.Helpers.GeneralHelpers.ExactMatch(.IsUnsigned, False) _
         )
       End With
     End Function

@@ -61,7 +61,7 @@ Public Class BusinessLogic
           Case e.KeyCode = Keys.F4
             ' A filter panel column width of 0 is taken as collapsed, so F4 highlights Expand;
             ' otherwise it highlights Collapse.
-            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
               _cfg.Fields.FilterPanelExpandButton.Highlight()
             Else
               _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -119,7 +119,7 @@ Public Class BusinessLogic
   Public Sub Grid_ButtonClick(sender As Object, buttonName As String, row As Controls.Grids.GridRow)
     With _cfg.Fields
       Select Case buttonName
-        Case Grid_Columns.EditDestructionCertificateButton.Name
+        Case Fields.Grid_Columns.EditDestructionCertificateButton.Name
           ' Rows without an ID open nothing. The value must be a boxed Integer, otherwise
           ' DirectCast throws.
           If row.Value(Fields.Grid_Columns.DestructionCertificateID) IsNot Nothing Then
@@ -136,11 +136,11 @@ Public Class BusinessLogic
   ''' </summary>
   Friend Sub Grid_RowDoubleClick(sender As Object, row As Controls.Grids.GridRow)
     With _cfg.Fields
-      If Grid_Columns.EditDestructionCertificateButton.ControlPermissions.CurrentPermissionType = Security.PermissionType.Visible OrElse
-          (Grid_Columns.EditDestructionCertificateButton.ControlPermissions.CurrentPermissionType = Security.PermissionType.Enabled AndAlso
-           Not Grid_Columns.EditDestructionCertificateButton.IsDataAction AndAlso
-           Not Grid_Columns.EditDestructionCertificateButton.ControlPermissions.IsModal) Then
-        Grid_ButtonClick(sender, Grid_Columns.EditDestructionCertificateButton.Name, row)
+      If Fields.Grid_Columns.EditDestructionCertificateButton.ControlPermissions.CurrentPermissionType = Security.PermissionType.Visible OrElse
+          (Fields.Grid_Columns.EditDestructionCertificateButton.ControlPermissions.CurrentPermissionType = Security.PermissionType.Enabled AndAlso
+           Not Fields.Grid_Columns.EditDestructionCertificateButton.IsDataAction AndAlso
+           Not Fields.Grid_Columns.EditDestructionCertificateButton.ControlPermissions.IsModal) Then
+        Grid_ButtonClick(sender, Fields.Grid_Columns.EditDestructionCertificateButton.Name, row)
       End If
     End With
   End Sub
@@ -189,7 +189,7 @@ Public Class BusinessLogic
     App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
     ' Focus moves into the content panel after collapsing, which requires that panel to hold at
     ' least one control.
-    _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).Controls(0), True)
+    _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), True)
   End Sub
 
   Public Sub ExpandFilterButton_Click(sender As Object, e As EventArgs)
@@ -449,7 +449,7 @@ Public Class BusinessLogic
   ''' </summary>
   Protected Function GetState() As State
     With _cfg.Fields
-      Return New State(Not ExactMatch(.DestructionCertificateStatusIDFilterComboBox.SelectedValue, CInt(DestructionCertificateStatusIDEnum.UnSigned)), Grid_DATA.CacheItem Is Nothing)
+      Return New State(Not ExactMatch(.DestructionCertificateStatusIDFilterComboBox.SelectedValue, CInt(GALROREN.Common.DAL.Constants.Enums.DestructionCertificateStatus.Unsigned)), Grid_DATA.CacheItem Is Nothing)
     End With
   End Function
 

@@ -103,7 +103,7 @@ Namespace DestructionCertificate.List
 				Finally
 					' This runs after every Return and catch, but reports only when a catch has
 					' set the abort flag.
-					If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+					If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
 				End Try
 
 			End With

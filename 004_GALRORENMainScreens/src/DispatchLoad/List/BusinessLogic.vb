@@ -693,7 +693,7 @@ Public Class BusinessLogic
 
         Dim success As Boolean = True
 
-        Dim warning As ProcResult = DispatchLoad_Dispatch.Execute(row.Value(m.Grid_Columns.DispatchLoadID))
+        Dim warning As ProcResult = APSV.DataLayer.DispatchLoad_Dispatch.Execute(row.Value(m.Grid_Columns.DispatchLoadID))
         If Not warning.Success Then
 
             success = False

@@ -145,8 +145,8 @@ Namespace DispatchOrder_Processing.Details
                                         lstRowsWithErrorsNotShownNorFixed.Add(String.Format("{0}: {1}{2}{3}",
                                             Fields.Grid_Columns.StockLayerStockLocationID.ColumnName,
                                                 id,
-                                                CRLF,
-                                                s.Substring(s.IndexOf("*"c)) & CRLF))
+                                                vbCrLf,
+                                                s.Substring(s.IndexOf("*"c)) & vbCrLf))
                                         Continue For
                                     Else
                                         ' The error row's values replace the freshly loaded row,
@@ -165,7 +165,7 @@ Namespace DispatchOrder_Processing.Details
                                 End If
                             Next
                             If lstRowsWithErrorsNotShownNorFixed.Count > 0 Then
-                                MessageBoxHelper.ShowOK(String.Format("Some row error(s) could not be displayed on the grid as the related grid row no longer exists. The related grid row may have been updated or deleted by another user.{0}Rows affected:{1}{2}", CRLF & CRLF, CRLF & CRLF, String.Join(CRLF, lstRowsWithErrorsNotShownNorFixed.ToArray)))
+                                MessageBoxHelper.ShowOK(String.Format("Some row error(s) could not be displayed on the grid as the related grid row no longer exists. The related grid row may have been updated or deleted by another user.{0}Rows affected:{1}{2}", vbCrLf & vbCrLf, vbCrLf & vbCrLf, String.Join(vbCrLf, lstRowsWithErrorsNotShownNorFixed.ToArray)))
                             End If
                             ' The error button is enabled only if at least one error row was
                             ' placed on the grid. For example, with 3 error rows and 1 not found,
@@ -241,8 +241,8 @@ Namespace DispatchOrder_Processing.Details
                                         lstRowsWithErrorsNotShownNorFixed.Add(String.Format("{0}: {1}{2}{3}",
                                             Fields.Movement_DispatchOrderProcessedGrid_Columns.MovementID.ColumnName,
                                                 id,
-                                                CRLF,
-                                                s.Substring(s.IndexOf("*"c)) & CRLF))
+                                                vbCrLf,
+                                                s.Substring(s.IndexOf("*"c)) & vbCrLf))
                                         Continue For
                                     Else
                                         oDT.Rows(oDT.Rows.IndexOf(foundRows(0))).ItemArray = errRow.ItemArray
@@ -254,7 +254,7 @@ Namespace DispatchOrder_Processing.Details
                                 End If
                             Next
                             If lstRowsWithErrorsNotShownNorFixed.Count > 0 Then
-                                MessageBoxHelper.ShowOK(String.Format("Some row error(s) could not be displayed on the grid as the related grid row no longer exists. The related grid row may have been updated or deleted by another user.{0}Rows affected:{1}{2}", CRLF & CRLF, CRLF & CRLF, String.Join(CRLF, lstRowsWithErrorsNotShownNorFixed.ToArray)))
+                                MessageBoxHelper.ShowOK(String.Format("Some row error(s) could not be displayed on the grid as the related grid row no longer exists. The related grid row may have been updated or deleted by another user.{0}Rows affected:{1}{2}", vbCrLf & vbCrLf, vbCrLf & vbCrLf, String.Join(vbCrLf, lstRowsWithErrorsNotShownNorFixed.ToArray)))
                             End If
                             If .Movement_DispatchOrderProcessedGrid.ErrorData.Rows.Count > lstRowsWithErrorsNotShownNorFixed.Count Then
                                 Fields.Movement_DispatchOrderProcessedGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = Security.PermissionType.Modify

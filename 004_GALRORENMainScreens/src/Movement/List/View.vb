@@ -37,7 +37,7 @@ Namespace Movement.List
       }
       ' The header section is fixed at 118 px. Its three rows (32 + 32 + 29 = 93) plus 10 px top
       ' and bottom padding use 113 of it, so taller rows here need a larger section height.
-      sections(0).AddViewColumn(New ViewColumn With {.Id = CONSTANTS.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
+      sections(0).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
       ' Rows are later reached by position as ViewRows(0), (1) and (2). Each row must be added
       ' before cells are put into it, and in this order.
       sections(0).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 32})
@@ -57,7 +57,7 @@ Namespace Movement.List
       sections.Add(New ViewSection())
       ' The Ids of this column and the collapsed one are what tell the two filter forms apart.
       ' Both use the application colours, so switching between them keeps the same background.
-      sections(1).AddViewColumn(New ViewColumn With {.Id = CONSTANTS.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215,
+      sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215,
                                                      .Padding = New Padding(5, 0, 0, 10)})
       sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Padding = New Padding(0, 0, 2, 0), .HeightSizeType = SizeType.Absolute, .Height = 41,
                                                               .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = _cfg.Fields.FilterPanelExpandedFilterLabel},
@@ -66,7 +66,7 @@ Namespace Movement.List
                                                               })
       ' GetFilterPanel builds the filter list here. Unlike the rows around it, this row gets no
       ' absolute height.
-      sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = CONSTANTS.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = GetFilterPanel()}}})
+      sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL, .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = GetFilterPanel()}}})
       sections(1).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 22,
                                                               .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = _cfg.Fields.Filter_ValidationLabel}}})
       ' A 10 px empty cell keeps the clear and filter buttons apart. The row's own 5 px left and
@@ -79,7 +79,7 @@ Namespace Movement.List
                                                               })
 
       ' Filter Panel Collapsed
-      sections(1).AddViewColumn(New ViewColumn With {.Id = CONSTANTS.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.Absolute, .Width = 0})
+      sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.Absolute, .Width = 0})
       ' This column starts at width 0, so on creation only the 215 px expanded column shows. Its
       ' first row is 41 px high like the expanded header row, so the expand button sits at the
       ' same height as the collapse button.
@@ -95,7 +95,7 @@ Namespace Movement.List
                                                               })
 
       ' No width is set here, unlike the 215 px and 0 px filter columns before it.
-      sections(1).AddViewColumn(New ViewColumn With {.Id = CONSTANTS.View.CONTENT_PANEL})
+      sections(1).AddViewColumn(New ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
       ' The Grid tab is added to the dock before the dock control is placed in the layout. Its
       ' name must stay the same as the one Initialise selects.
       _cfg.Fields.Tabs.AddTabToTabDock("Grid", GetGridPanel())
@@ -104,7 +104,7 @@ Namespace Movement.List
       ' this index.
       sections(1).ViewColumns(2).AddViewRow(New ViewRow With {.ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = _cfg.Fields.Tabs.TabDock}}})
 
-      Return New LayoutPanel(sections) With {.Id = CONSTANTS.View.SCREEN_PANEL}
+      Return New LayoutPanel(sections) With {.Id = RalnoRo.WinForms.Constants.View.SCREEN_PANEL}
     End Function
 
     ' Grid

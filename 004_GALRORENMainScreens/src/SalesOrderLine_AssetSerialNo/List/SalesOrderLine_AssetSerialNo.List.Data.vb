@@ -11,7 +11,7 @@ Friend Module Grid_DATA
     ''' </summary>
     Public Function IsValid() As Boolean
         If CacheItem Is Nothing Then Return False
-        If DataLayer.SalesOrderLine_AssetSerialNoList.CacheExists(CacheItem.CacheItemID) = False OrElse CacheItem.ExpiryDateTime <= Date.Now() Then
+        If DataLayer.SalesOrderLine_AssetSerialNoList.Item(CacheItem.CacheItemID) = False OrElse CacheItem.ExpiryDateTime <= Date.Now() Then
             CacheItem = Nothing
             Return False
         Else

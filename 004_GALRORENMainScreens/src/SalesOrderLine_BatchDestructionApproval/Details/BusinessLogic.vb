@@ -325,7 +325,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
 
                 Select Case buttonName
 
-                    Case .Grid_EditAssetButton.Name
+                    Case GRID_EDITASSETBUTTON
 
                         If row(.Grid_Columns.SalesOrderLineID) IsNot Nothing Then
 
@@ -333,7 +333,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
 
                         End If
 
-                    Case .Grid_EditSalesOrderButton.Name
+                    Case GRID_EDITSALESORDERBUTTON
 
                         If row(.Grid_Columns.SalesOrderLineID) IsNot Nothing Then
 

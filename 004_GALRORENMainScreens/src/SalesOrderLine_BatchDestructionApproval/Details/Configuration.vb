@@ -190,7 +190,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
 
                 ' The grid cache and rows are emptied so results from an earlier visit are not
                 ' shown.
-                .Grid_DATA.CacheItem = Nothing
+                Grid_DATA.CacheItem = Nothing
                 .Fields.Grid.Clear()
             End With
 

@@ -163,7 +163,7 @@ Namespace SalesOrderLine_CheckIn.Details
                         Case e.KeyCode = Keys.F4
                             ' A width of zero means the filter panel is collapsed, so the expand
                             ' button is highlighted. Otherwise the collapse button is.
-                            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                                 _cfg.Fields.FilterPanelExpandButton.Highlight()
                             Else
                                 _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -364,7 +364,7 @@ Namespace SalesOrderLine_CheckIn.Details
             App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
             ' Focus moves to the first control of the content panel. Controls(0) assumes the panel
             ' holds at least one control.
-            _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing).Controls(0), True)
+            _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), True)
         End Sub
 
         Public Sub ExpandFilterButton_Click(sender As System.Object, e As System.EventArgs)

@@ -187,9 +187,7 @@ Public Class Configuration : Inherits RalnoRo.WinForms.Base.Configuration
     Settings.WFSV.IsSuppressEvents = True
 
     ' clear any previous selection data from cache and controls
-    With Grid_DATA
-      .CacheItem = Nothing
-    End With
+    Grid_DATA.CacheItem = Nothing
     Fields.Grid.Clear()
 
     Settings.WFSV.IsSuppressEvents = False

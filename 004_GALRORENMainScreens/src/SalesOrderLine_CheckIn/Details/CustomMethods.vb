@@ -33,7 +33,7 @@ Namespace SalesOrderLine_CheckIn.Details
             With _cfg.Fields
 
                 '  Update Check In Button Caption
-                Dim result As CacheItem
+                Dim result As GALROREN.Common.DAL.Framework.CacheItem
                 ' The pallet is looked up by the name typed in the filter box. Anything other than
                 ' exactly one row is treated as no pallet selected.
                 result = APSV.DataLayer.StockLocation_DeliveryPalletCheckIn.Get(Nothing, CStr(.DeliveryPalletStockLocationNameFilterTextBox.Value), Nothing)
@@ -141,7 +141,7 @@ Namespace SalesOrderLine_CheckIn.Details
             With _cfg.Fields
                 ' The pallet's state is read again from the data layer rather than from the screen
                 ' fields, so the toggle works from the stored value.
-                Dim result As CacheItem = APSV.DataLayer.StockLocation_SimpleList.Get(.DeliveryPalletStockLocationID, False, Nothing, Nothing)
+                Dim result As GALROREN.Common.DAL.Framework.CacheItem = APSV.DataLayer.StockLocation_SimpleList.Get(.DeliveryPalletStockLocationID, False, Nothing, Nothing)
 
                 If Not result.Success Then
                     Return New CustomMethodError(result)

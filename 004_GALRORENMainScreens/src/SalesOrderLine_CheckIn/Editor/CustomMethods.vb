@@ -49,7 +49,7 @@ Public Class CustomMethods
                         MainForm.SelectNextControlFrom = .CleanAtCheckInYNAnswerIDComboBox
                     End If
                 Case Else
-                    SendTabKeyPress(sender, e)
+                    MainForm.SendTabKeyPress(sender, e)
             End Select
         End With
     End Sub

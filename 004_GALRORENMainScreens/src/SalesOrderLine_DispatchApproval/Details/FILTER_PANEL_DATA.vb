@@ -303,7 +303,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - Manufacturer - [ManufacturerID]"
         If fields.ManufacturerIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If ManufacturerID_CACHEITEM Is Nothing Then Return False
-            If Not GALROREN.Common.DAL.Silos.Manufacturer.CacheExists(ManufacturerID_CACHEITEM.CacheItemID) Or ManufacturerID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.Manufacturer.CacheExists(ManufacturerID_CACHEITEM.CacheItemID) Or ManufacturerID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 ManufacturerID_CACHEITEM = Nothing
                 Return False
             End If
@@ -312,7 +312,7 @@ Friend Module FILTER_PANEL_DATA
 #Region "MULTI VALUE REFERENCES TO CACHE: - FailureCategory_List - [FailureCategoryID]"
         If fields.FailureCategoryIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ViewOnly Then
             If FailureCategoryID_CACHEITEM Is Nothing Then Return False
-            If Not FailureCategory_List.CacheExists(FailureCategoryID_CACHEITEM.CacheItemID) Or FailureCategoryID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
+            If Not GALROREN.Common.Helpers.APSV.DataLayer.FailureCategory_List.CacheExists(FailureCategoryID_CACHEITEM.CacheItemID) Or FailureCategoryID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
                 FailureCategoryID_CACHEITEM = Nothing
                 Return False
             End If

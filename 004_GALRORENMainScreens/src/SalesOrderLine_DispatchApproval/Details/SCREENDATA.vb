@@ -27,7 +27,7 @@ Friend Module SCREENDATA
         If CacheItem Is Nothing Then Return False
         ' An item expiring exactly now counts as expired. ExpiryDateTime is compared with local
         ' time.
-        If Not GALROREN.Common.DAL.Silos.DispatchOrder.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now Then
+        If Not GALROREN.Common.Helpers.APSV.DataLayer.DispatchOrder.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now Then
             CacheItem = Nothing
             Return False
         End If

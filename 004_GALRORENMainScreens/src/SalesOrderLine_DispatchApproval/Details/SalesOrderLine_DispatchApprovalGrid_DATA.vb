@@ -25,7 +25,7 @@ Friend Module SalesOrderLine_DispatchApprovalGrid_DATA
         If CacheItem Is Nothing Then Return False
         ' Or evaluates both sides, and CacheItem is non-null here. Expiry equal to now counts as
         ' expired.
-        If Not SalesOrderLine_DispatchApprovalList.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now Then
+        If Not GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_DispatchApprovalList.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now Then
             CacheItem = Nothing
             Return False
         End If

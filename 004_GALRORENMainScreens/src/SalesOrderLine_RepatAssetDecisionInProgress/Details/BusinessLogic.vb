@@ -185,7 +185,7 @@ Namespace SalesOrderLine_RepatAssetDecisionInProgress.Details
           ElseIf e.KeyCode = Keys.F4 Then ' Handle F4
 
             ' Expand / Collapse Filter Panel
-            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
 
               ' A filter column width of 0 means the panel is collapsed, so F4 highlights expand.
               ' Otherwise it highlights collapse.
@@ -564,7 +564,7 @@ Namespace SalesOrderLine_RepatAssetDecisionInProgress.Details
       App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 
       ' Set focus to top left control (in this case the first filter on screen)
-      _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
+      _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
 
     End Sub
 

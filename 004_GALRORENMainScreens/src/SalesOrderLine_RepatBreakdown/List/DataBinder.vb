@@ -30,7 +30,7 @@ Public Class DataBinder
 
         Try
             Grid_DATA.CacheItem = APSV.DataLayer.SalesOrderLine_RepatList.Get(ctrl.AssetSerialNoFilterTextBox.Value, ctrl.AssetTypeIDFilterComboBox.SelectedValue, ctrl.CompositeOwnerClientIDFilterComboBox.SelectedValue, ctrl.LocationIDFilterComboBox.SelectedValue, ctrl.RepatAssetStatusIDFilterComboBox.SelectedValue, ctrl.SalesOrderID, ctrl.ConsignmentClientIDFilterComboBox.SelectedValue, ctrl.ModelGroupIDFilterComboBox.SelectedValue, ctrl.ReturnReasonIDFilterComboBox.SelectedValue, ctrl.DestructionApprovedFromDateFilterDatePicker.Value, ctrl.DestructionApprovedToDateFilterDatePicker.Value)
-            If Not Grid_DATA.CacheItem.Success Then Throw New Structures.ScreenDataException(Grid_DATA.CacheItem, ShowRetrybutton:=False)
+            If Not Grid_DATA.CacheItem.Success Then Throw New Structures.ScreenDataException(Grid_DATA.CacheItem)
 
             ctrl.Grid.ControlPermissions.RuntimePermissionType = RalnoRo.WinForms.Security.PermissionType.Enabled
 
@@ -168,7 +168,7 @@ Public Class DataBinder
 
 
         FILTER_PANEL_DATA.CompositeOwnerClientID_CACHEITEM = APSV.DataLayer.Client_OwnerInclIndustryList.Get(False)
-        If Not FILTER_PANEL_DATA.CompositeOwnerClientID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.CompositeOwnerClientID_CACHEITEM, ShowRetrybutton:=False)
+        If Not FILTER_PANEL_DATA.CompositeOwnerClientID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.CompositeOwnerClientID_CACHEITEM)
         ctrl.CompositeOwnerClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.CompositeOwnerClientID_CACHEITEM.Data, DAL.Silos.Client_OwnerInclIndustryList.Fields.CLIENTID, DAL.Silos.Client_OwnerInclIndustryList.Fields.CLIENTNAME)
         If _cfg.IsInitialised = False Then
             ' A spawned screen opens with the owner passed in by the caller.
@@ -179,21 +179,21 @@ Public Class DataBinder
 
 
         FILTER_PANEL_DATA.RepatAssetStatusID_CACHEITEM = APSV.DataLayer.RepatAssetStatus.Get
-        If Not FILTER_PANEL_DATA.RepatAssetStatusID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.RepatAssetStatusID_CACHEITEM, ShowRetrybutton:=False)
+        If Not FILTER_PANEL_DATA.RepatAssetStatusID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.RepatAssetStatusID_CACHEITEM)
         ctrl.RepatAssetStatusIDFilterComboBox.Initialize(FILTER_PANEL_DATA.RepatAssetStatusID_CACHEITEM.Data, DAL.Silos.RepatAssetStatus.Fields.REPATASSETSTATUSID, DAL.Silos.RepatAssetStatus.Fields.REPATASSETSTATUSNAME)
 
 
         FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM = APSV.DataLayer.ReturnReason.Get()
-        If Not FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM, ShowRetrybutton:=False)
+        If Not FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM)
         ctrl.ReturnReasonIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM.Data, DAL.Silos.ReturnReason.Fields.RETURNREASONID, DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)
 
         FILTER_PANEL_DATA.AssetTypeID_CACHEITEM = APSV.DataLayer.AssetType_SimpleList.Get()
-        If Not FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM, ShowRetrybutton:=False)
+        If Not FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM)
         ctrl.AssetTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Data, DAL.Silos.AssetType_SimpleList.Fields.ASSETTYPEID, DAL.Silos.AssetType_SimpleList.Fields.ASSETTYPENAME)
 
 
         FILTER_PANEL_DATA.LocationID_CACHEITEM = APSV.DataLayer.Location.Get()
-        If Not FILTER_PANEL_DATA.LocationID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.LocationID_CACHEITEM, ShowRetrybutton:=False)
+        If Not FILTER_PANEL_DATA.LocationID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.LocationID_CACHEITEM)
         ctrl.LocationIDFilterComboBox.Initialize(FILTER_PANEL_DATA.LocationID_CACHEITEM.Data, DAL.Silos.Location.Fields.LOCATIONID, DAL.Silos.Location.Fields.LOCATIONNAME)
         ' Location defaults to the remembered value only when the screen was not spawned. Whatever
         ' the combo then holds is stored back as the remembered value.
@@ -206,7 +206,7 @@ Public Class DataBinder
 
 
         FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM = APSV.DataLayer.Client_SimpleList.Get()
-        If Not FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM, ShowRetrybutton:=False)
+        If Not FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM)
         ctrl.ConsignmentClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM.Data, DAL.Silos.Client_SimpleList.Fields.CLIENTID, DAL.Silos.Client_SimpleList.Fields.CLIENTNAME)
 
 
@@ -215,7 +215,7 @@ Public Class DataBinder
         ' chosen.
         If ctrl.AssetTypeIDFilterComboBox.SelectedValue IsNot Nothing And ctrl.CompositeOwnerClientIDFilterComboBox.SelectedValue IsNot Nothing Then
             FILTER_PANEL_DATA.ModelGroupID_CACHEITEM = APSV.DataLayer.ModelGroup.Get(, , ctrl.AssetTypeIDFilterComboBox.SelectedValue, ctrl.CompositeOwnerClientIDFilterComboBox.SelectedValue, False)
-            If Not FILTER_PANEL_DATA.ModelGroupID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.ModelGroupID_CACHEITEM, ShowRetrybutton:=False)
+            If Not FILTER_PANEL_DATA.ModelGroupID_CACHEITEM.Success Then Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.ModelGroupID_CACHEITEM)
             ctrl.ModelGroupIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ModelGroupID_CACHEITEM.Data, DAL.Silos.ModelGroup.Fields.MODELGROUPID, DAL.Silos.ModelGroup.Fields.MODELGROUPNAME)
             ctrl.ModelGroupIDFilterComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.Enabled
         Else
@@ -265,7 +265,7 @@ Public Class DataBinder
 
         If ctrl.SalesOrderID IsNot Nothing Then
             Dim salesOrderSearchData = APSV.DataLayer.SalesOrder_Search.Get(, Nothing, ctrl.SalesOrderID)
-            If Not salesOrderSearchData.Success Then Throw New Structures.ScreenDataException(salesOrderSearchData, ShowRetrybutton:=False)
+            If Not salesOrderSearchData.Success Then Throw New Structures.ScreenDataException(salesOrderSearchData)
             If Not salesOrderSearchData.IsEmpty Then
                 ' Only the first returned row is used.
                 ctrl.SalesOrderIDFilterSelector.Value = salesOrderSearchData.Data.Rows(0).Field(Of String)(DAL.Silos.SalesOrder_Search.Fields.SALESORDERFULLNAME)

@@ -40,9 +40,9 @@ Public Class Fields
 #Region "Public Properties"
 
 #Region "Header"
-    Public Property HeaderPanelTitleLabel As Label Implements IScreenBase.HeaderPanelTitleLabel
-    Public Property HeaderPanelSubTitleLabel As Label Implements IScreenBase.HeaderPanelSubTitleLabel
-    Public Property HeaderPanelUserInfoLabel As Label Implements IScreenBase.HeaderPanelUserInfoLabel
+    Public Property HeaderPanelTitleLabel As Label
+    Public Property HeaderPanelSubTitleLabel As Label
+    Public Property HeaderPanelUserInfoLabel As Label
 #End Region
 
 #Region "Filters"

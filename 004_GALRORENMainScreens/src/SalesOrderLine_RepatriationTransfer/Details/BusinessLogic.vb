@@ -304,7 +304,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
         ' When no row is left ticked, the grid's dirty flag is cleared and permissions are
         ' recomputed. This takes the screen out of modal state without a save.
-        Dim Rows() As DataRow = (GeneralHelpers.Filter(.Grid.Data, Grid_Columns.IsSelected.ColumnName, True))
+        Dim Rows As DataTable = (GeneralHelpers.Filter(.Grid.Data, Grid_Columns.IsSelected.ColumnName, True))
         If GeneralHelpers.IsEmpty(Rows) Then
           ' Remove dirty flag
           .Grid.IsDirty = False
@@ -325,7 +325,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
         Select Case buttonName
 
-          Case NameOf(GALROREN.Main.Screens.SalesOrderLine_RepatriationTransfer.Details.Fields.Grid_Columns.GRID_EDITASSETBUTTON)
+          Case GRID_EDITASSETBUTTON
             ' All three buttons need a SalesOrderLineID on the row, including the asset button,
             ' which itself only uses AssetID.
             If Not row.Value(Grid_Columns.SalesOrderLineID) Is Nothing Then
@@ -335,7 +335,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
             End If
 
-          Case NameOf(GALROREN.Main.Screens.SalesOrderLine_RepatriationTransfer.Details.Fields.Grid_Columns.GRID_EDITSALESORDERBUTTON)
+          Case GRID_EDITSALESORDERBUTTON
             If Not row.Value(Grid_Columns.SalesOrderLineID) Is Nothing Then
               App.MainForm.OpenScreen(GetType(Screens.SalesOrder.Details.Configuration), New Screens.SalesOrder.Details.SpawnParameters With {
                                                                           .IsSalesOrderLineTab = True,
@@ -346,7 +346,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
           ' Opens the row's pending transfer order on its transfer-line tab. The button above
           ' opens the row's current sales order on its line tab instead.
-          Case NameOf(GALROREN.Main.Screens.SalesOrderLine_RepatriationTransfer.Details.Fields.Grid_Columns.GRID_EDITSALESORDER_TRANSFERBUTTON)
+          Case GRID_EDITSALESORDER_TRANSFERBUTTON
             If Not row.Value(Grid_Columns.SalesOrderLineID) Is Nothing Then
               App.MainForm.OpenScreen(GetType(Screens.SalesOrder.Details.Configuration), New Screens.SalesOrder.Details.SpawnParameters With {
                                                                           .IsSalesOrderTransferLineTab = True,
@@ -399,7 +399,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
            Grid_Columns.GridDropdownButton.DropDownButtonMenuItems(0).ControlPermissions.CurrentPermissionType = PermissionType.ReadOnly AndAlso
            Not Grid_Columns.GridDropdownButton.DropDownButtonMenuItems(0).IsDataAction AndAlso
            Not Grid_Columns.GridDropdownButton.DropDownButtonMenuItems(0).ControlPermissions.IsModal Then
-          Grid_ButtonClick(sender, NameOf(GALROREN.Main.Screens.SalesOrderLine_RepatriationTransfer.Details.Fields.Grid_Columns.GRID_EDITASSETBUTTON), row)
+          Grid_ButtonClick(sender, GRID_EDITASSETBUTTON, row)
         End If
 
       End With
@@ -1196,7 +1196,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
       With _cfg.Fields
         Dim state = New State(
           Add:=Not .SalesOrderID.HasValue,
-          Modify:=.SalesOrderID.HasValue,
+          Edit:=.SalesOrderID.HasValue,
           HasNoGridData:=Grid_DATA.CacheItem Is Nothing OrElse IsEmpty(Grid_DATA.CacheItem.Data),
           HasNoLocationIDFilter:=Not .LocationIDFilterComboBox.SelectedValue.HasValue,
           IsNotOpenTransfer:=ExactMatch(.IsOpenTransfer, False))

@@ -227,7 +227,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
                 ' Only the main tab is handled. Any other selected tab skips the grid refresh and
                 ' permission update.
                 Select Case Fields.Tabs.SelectedTab
-                    Case Fields.MainTab.TabText
+                    Case Fields.MainTab.Name
                         If IsContentShowing Then
                             _businessLogic.RefreshGrids_MainTab(Nothing, Nothing)
 
@@ -255,10 +255,10 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
                 ' The panel collapses only when there is content to show and the user's
                 ' auto-collapse setting is on. In every other case it is expanded.
                 If IsContentShowing AndAlso WFSV.IsAutoCollapseFilterPanel Then
-                    App.MainForm.CollapseFilterPanel(IsContentShowing)
+                    RalnoRo.WinForms.Base.App.MainForm.CollapseFilterPanel(IsContentShowing)
 
                 Else
-                    App.MainForm.ExpandFilterPanel(IsContentShowing)
+                    RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(IsContentShowing)
 
                 End If
 
@@ -348,7 +348,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
         ''' </summary>
         Friend Sub SetContentPanelVisibility(isVisible As Boolean)
             With Fields
-                Dim panel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
+                Dim panel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
                 If panel IsNot Nothing Then
 
                     panel.Visible = isVisible

@@ -147,15 +147,15 @@ Public Class CustomMethods
                 ' and If treats that as false. So the default No is set only when the requirement
                 ' is True and the check-in answer is not True.
                 If .IsReverseRepairReq <> False AndAlso .WorkReqAtCheckInYNAnswerID_IsYes <> True Then
-                    .ReverseRepairYNAnswerIDComboBox.SelectedValue = DAL.Enums.YNAnswers.No
+                    .ReverseRepairYNAnswerIDComboBox.SelectedValue = DAL.Constants.Enums.YNAnswer.No
                 End If
 
                 If .IsCleanAtCheckInReq <> False AndAlso .WorkReqAtCheckInYNAnswerID_IsYes <> True Then
-                    .CleanAtCheckInYNAnswerIDComboBox.SelectedValue = DAL.Enums.YNAnswers.No
+                    .CleanAtCheckInYNAnswerIDComboBox.SelectedValue = DAL.Constants.Enums.YNAnswer.No
                 End If
 
                 If .IsRepairAtCheckInReq <> False AndAlso .WorkReqAtCheckInYNAnswerID_IsYes <> True Then
-                    .RepairAtCheckInYNAnswerIDComboBox.SelectedValue = DAL.Enums.YNAnswers.No
+                    .RepairAtCheckInYNAnswerIDComboBox.SelectedValue = DAL.Constants.Enums.YNAnswer.No
                 End If
 
                 If .AssetSerialNoTextBox.Value IsNot Nothing Then
@@ -340,7 +340,7 @@ Public Class CustomMethods
 
             ' This goes by the combo the user leaves, so a No set during conveyor validation stops
             ' the repair check-in.
-            ElseIf .ReverseRepairYNAnswerIDComboBox.SelectedValue = DAL.Enums.YNAnswers.Yes Then   '2024-01-05 - changed from .IsReverseRepairReq
+            ElseIf .ReverseRepairYNAnswerIDComboBox.SelectedValue = DAL.Constants.Enums.YNAnswer.Yes Then   '2024-01-05 - changed from .IsReverseRepairReq
                 MainForm.NextScreenNavigation = New RalnoRo.WinForms.Models.NavigationItem With {
                    .ConfigurationType = GetType(SalesOrderLine_CheckIn.Editor.Configuration),
                    .SpawnParameters = New SalesOrderLine_CheckIn.Editor.SpawnParameters With {

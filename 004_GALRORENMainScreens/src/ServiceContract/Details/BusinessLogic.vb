@@ -239,7 +239,7 @@ Namespace ServiceContract.Details
                 Try
                     ' The workbook title is the contract's full name followed by " Quarantine
                     ' Assets". A contract named "SC-100" gives "SC-100 Quarantine Assets".
-                    Dim xReportHelper As New ReportHelper(New Excel.Report(String.Format("{0} Quarantine Assets", .ServiceContractFullName), .ServiceContractID))
+                    Dim xReportHelper As New ReportHelper(New GALROREN.Common.Reports.ServiceContractItem.Excel.Report(String.Format("{0} Quarantine Assets", .ServiceContractFullName), .ServiceContractID))
                     ' OpenAsExcel returns False on failure, and the helper's ErrorMessage is shown
                     ' instead.
                     If xReportHelper.OpenAsExcel(Nothing, Nothing) = False Then MessageBoxHelper.ShowOK(xReportHelper.ErrorMessage, False)

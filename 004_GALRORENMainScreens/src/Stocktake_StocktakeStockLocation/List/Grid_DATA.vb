@@ -122,6 +122,16 @@ Friend Module FILTER_PANEL_DATA
     ''' </remarks>
     Public Property FilterServiceContractID_CACHEITEM As GALROREN.Common.DAL.Framework.CacheItem
 
+    ''' <summary>
+    ''' The filter values cleared with their cache items when the screen is shown (Configuration.ShowScreen).
+    ''' </summary>
+    Public Property LocationID As Integer?
+    Public Property StockLocationStockLocationID As Integer?
+    Public Property StocktakeID As Integer?
+    Public Property FilterConsignmentClientID As Integer?
+    Public Property FilterDispatchOrderID As Integer?
+    Public Property FilterServiceContractID As Integer?
+
 #End Region
 
 #Region " Methods "

@@ -50,7 +50,7 @@ Namespace UndoDispatchApprovalImport.Details
 
                 ' On success this opens the dispatch order details for the same DispatchOrderID,
                 ' passing False as the last argument.
-                App.MainForm.OpenScreen(GetType(Screens.DispatchOrder.Details.Configuration), New Screens.DispatchOrder.Details.SpawnParameters With {
+                RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.DispatchOrder.Details.Configuration), New Screens.DispatchOrder.Details.SpawnParameters With {
                     .DispatchOrderID = _cfg.Fields.DispatchOrderID
                     }, False)
 
@@ -75,7 +75,7 @@ Namespace UndoDispatchApprovalImport.Details
                     Exit Sub
                 End Try
 
-                App.MainForm.OpenScreen(GetType(Screens.DispatchOrder.Details.Configuration), New Screens.DispatchOrder.Details.SpawnParameters With {
+                RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Screens.DispatchOrder.Details.Configuration), New Screens.DispatchOrder.Details.SpawnParameters With {
                     .DispatchOrderID = _cfg.Fields.DispatchOrderID
                     }, False)
 

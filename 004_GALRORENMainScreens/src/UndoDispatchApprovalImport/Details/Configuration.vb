@@ -103,9 +103,9 @@ Namespace UndoDispatchApprovalImport.Details
                 ' members, so both must exist before it is built. Each part is created only when
                 ' missing, so calling Initialise again keeps the same instances and does not hook
                 ' the handlers a second time.
-                If _fields Is Nothing Then _fields = New Fields(config:=Me)
+                If _fields Is Nothing Then _fields = New Fields(configuration:=Me)
                 If _customMethods Is Nothing Then _customMethods = New CustomMethods(config:=Me)
-                If _dataBinder Is Nothing Then _dataBinder = New DataBinder(config:=Me)
+                If _dataBinder Is Nothing Then _dataBinder = New DataBinder(configuration:=Me)
                 If _businessLogic Is Nothing Then _businessLogic = New BusinessLogic(config:=Me)
                 If _controller Is Nothing Then _controller = New Controller(config:=Me)
                 If _view Is Nothing Then _view = New View(config:=Me)

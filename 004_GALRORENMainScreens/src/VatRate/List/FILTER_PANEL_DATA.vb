@@ -13,7 +13,7 @@ Namespace VatRate.List
 
 			' The VAT type cache is required only when the filter combo box may be shown;
 			' otherwise this always returns True.
-			If ControlPermissionsHelpers.IsControlPermissionShowPermitted(fields.VatTypeIDFilterComboBox) Then
+			If fields.VatTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Permitted Then
 				If VatTypeID_CACHEITEM Is Nothing Then Return False
 				If Not APSV.DataLayer.VATType.CacheExists(VatTypeID_CACHEITEM.CacheItemID) Or VatTypeID_CACHEITEM.ExpiryDateTime <= DateTime.Now Then
 					VatTypeID_CACHEITEM = Nothing
