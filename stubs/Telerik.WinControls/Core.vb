@@ -304,6 +304,7 @@ Namespace Telerik.WinControls
 
         Private _dragInstance As Object
         Private _sourceControl As Control
+        Private _startPoint As Point
 
         ''' <summary>Finds the element at a screen point; set by the controls that host elements.</summary>
         Public Shared Property HitTester As Func(Of Point, Object)
@@ -316,6 +317,7 @@ Namespace Telerik.WinControls
 
         Public Sub Start(dragInstance As Object)
             _dragInstance = dragInstance
+            _startPoint = Control.MousePosition
             _sourceControl = Nothing
             Dim element = TryCast(dragInstance, RadElement)
             If element IsNot Nothing Then _sourceControl = element.HostControl
@@ -337,6 +339,9 @@ Namespace Telerik.WinControls
             Dim instance = _dragInstance
             _dragInstance = Nothing
             If hitTarget Is Nothing Then Exit Sub
+            ' A release without moving past the drag size is a click, not a drop.
+            Dim dragSize = SystemInformation.DragSize
+            If Math.Abs(screenPoint.X - _startPoint.X) <= dragSize.Width \ 2 AndAlso Math.Abs(screenPoint.Y - _startPoint.Y) <= dragSize.Height \ 2 Then Exit Sub
             Dim overArgs As New RadDragOverEventArgs(instance, hitTarget)
             RaiseEvent PreviewDragOver(Me, overArgs)
             If Not overArgs.CanDrop Then Exit Sub

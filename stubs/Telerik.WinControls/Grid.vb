@@ -371,6 +371,24 @@ Namespace Telerik.WinControls.UI
         Public Property Value As Object
         Public Property DataBoundItem As Object
 
+        ''' <summary>The list element of the list the item was added to (Nothing before).</summary>
+        Public Property Owner As RadListElement
+
+        ''' <summary>The item's position in its list; -1 when it is in none.</summary>
+        Public ReadOnly Property RowIndex As Integer
+            Get
+                If Owner Is Nothing Then Return -1
+                Return Owner.ListControl.Items.IndexOf(Me)
+            End Get
+        End Property
+
+        ''' <summary>True when the item is selected in its list.</summary>
+        Public ReadOnly Property Selected As Boolean
+            Get
+                Return Owner IsNot Nothing AndAlso Owner.ListControl.ListControl.SelectedItems.Contains(Me)
+            End Get
+        End Property
+
         Public Overrides Function ToString() As String
             Return Text
         End Function
@@ -509,7 +527,9 @@ Namespace Telerik.WinControls.UI
     Public Class RadCheckBox
         Inherits RadControl
 
-        Public ReadOnly CheckControl As New CheckBox With {.Dock = DockStyle.Fill}
+        ' The box and caption sit at the top, like label and drop-down text, so a host taller than
+        ' its layout row still shows them.
+        Public ReadOnly CheckControl As New CheckBox With {.Dock = DockStyle.Fill, .CheckAlign = ContentAlignment.TopLeft, .TextAlign = ContentAlignment.TopLeft}
 
         Public Event ToggleStateChanged As EventHandler
 
@@ -607,6 +627,44 @@ Namespace Telerik.WinControls.UI
         Inherits RadElement
 
         Public Property AllowDrop As Boolean
+
+        ''' <summary>The list control the element belongs to.</summary>
+        Friend Property ListControl As RadListControl
+
+        Public ReadOnly Property ElementTree As ListElementTree
+            Get
+                Return New ListElementTree(Me)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' The elements of a list control: the list element and one visual item per shown item.
+    ''' </summary>
+    Public Class ListElementTree
+        Private ReadOnly _listElement As RadListElement
+
+        Friend Sub New(listElement As RadListElement)
+            _listElement = listElement
+        End Sub
+
+        ''' <summary>The control the elements are drawn on.</summary>
+        Public ReadOnly Property Control As Control
+            Get
+                Return _listElement.ListControl
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The visual item of the item at a point of the list (in the list's client coordinates),
+        ''' or the list element itself where there is no item.
+        ''' </summary>
+        Public Function GetElementAtPoint(point As Point) As RadElement
+            Dim list = _listElement.ListControl.ListControl
+            Dim index = list.IndexFromPoint(point)
+            If index < 0 OrElse index >= _listElement.ListControl.Items.Count Then Return _listElement
+            Return New RadListVisualItem With {.Data = _listElement.ListControl.Items(index), .HostControl = list}
+        End Function
     End Class
 
     Public Class RadListVisualItem
@@ -621,10 +679,14 @@ Namespace Telerik.WinControls.UI
 
         Public ReadOnly ListControl As New ListBox With {.Dock = DockStyle.Fill, .IntegralHeight = False}
 
+        Shared Sub New()
+            If RadDragDropService.HitTester Is Nothing Then RadDragDropService.HitTester = AddressOf HitTest
+        End Sub
+
         Public Sub New()
             Controls.Add(ListControl)
-            Items = New RadListItemCollection(ListControl)
-            ListElement = New RadListElement With {.HostControl = ListControl}
+            ListElement = New RadListElement With {.HostControl = ListControl, .ListControl = Me}
+            Items = New RadListItemCollection(ListControl) With {.Owner = ListElement}
             AddHandler ListControl.MouseDown, Sub(s, e) OnMouseDown(e)
             AddHandler ListControl.KeyDown, Sub(s, e) OnKeyDown(e)
             AddHandler ListControl.SelectedIndexChanged, Sub(s, e) RaiseEvent SelectedIndexChanged(Me, e)
@@ -634,6 +696,24 @@ Namespace Telerik.WinControls.UI
 
         Public ReadOnly Property Items As RadListItemCollection
         Public ReadOnly Property ListElement As RadListElement
+
+        ''' <summary>
+        ''' Finds the list element or list item under a screen point, for drops between lists.
+        ''' </summary>
+        Private Shared Function HitTest(screenPoint As Point) As Object
+            For Each form As Form In Application.OpenForms
+                If Not form.Visible OrElse Not form.Bounds.Contains(screenPoint) Then Continue For
+                Dim control As Control = form
+                Do
+                    Dim child = control.GetChildAtPoint(control.PointToClient(screenPoint), GetChildAtPointSkip.Invisible)
+                    If child Is Nothing Then Exit Do
+                    control = child
+                Loop
+                Dim list = TryCast(control.Parent, RadListControl)
+                If list IsNot Nothing Then Return list.ListElement.ElementTree.GetElementAtPoint(control.PointToClient(screenPoint))
+            Next
+            Return Nothing
+        End Function
 
         Public Property SelectionMode As SelectionMode
             Get
@@ -673,17 +753,25 @@ Namespace Telerik.WinControls.UI
             Return Me.Any(Function(i) i.Text = text)
         End Function
 
+        ''' <summary>The list element the items belong to.</summary>
+        Friend Property Owner As RadListElement
+
         Protected Overrides Sub InsertItem(index As Integer, item As RadListDataItem)
             MyBase.InsertItem(index, item)
             _list.Items.Insert(index, item)
+            item.Owner = Owner
         End Sub
 
         Protected Overrides Sub RemoveItem(index As Integer)
+            Me(index).Owner = Nothing
             MyBase.RemoveItem(index)
             _list.Items.RemoveAt(index)
         End Sub
 
         Protected Overrides Sub ClearItems()
+            For Each listItem In Me
+                listItem.Owner = Nothing
+            Next
             MyBase.ClearItems()
             _list.Items.Clear()
         End Sub

@@ -60,6 +60,7 @@ Namespace Constants
         Normal = None
         NotApplicable = None
         NotSet = None
+        NotSpecified = None
         NotValueChanged = None
         Other = None
         OtherSystemEvent = None

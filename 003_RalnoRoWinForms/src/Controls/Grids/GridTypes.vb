@@ -195,10 +195,14 @@ Namespace Controls.Grids
     Public Class DropDownButtonMenuItem
         Inherits GridPermissionable
 
-        Public Sub New(actionName As String, caption As String, Optional itemType As DropDownButtonMenuItemType = DropDownButtonMenuItemType.Standard,
-                       Optional designPermissionType As PermissionType? = Nothing, Optional isDataAction As Boolean = False,
-                       Optional securityGroup As String = Nothing, Optional imageKey As Object = Nothing, Optional hideOnDisable As Object = Nothing,
-                       Optional controlPermissionsSecurityGroup As String = Nothing, Optional enableColumn As Object = Nothing)
+        ' The screens' argument order: action, caption, permission, image key (the drop-down column's
+        ' name), security group, data action and hide-on-disable flags, item type, a second security
+        ' group, and the column whose value enables the item.
+        Public Sub New(actionName As String, caption As String, Optional designPermissionType As PermissionType? = Nothing,
+                       Optional imageKey As Object = Nothing, Optional controlPermissionsSecurityGroup As String = Nothing,
+                       Optional isDataAction As Boolean = False, Optional hideOnDisable As Object = Nothing,
+                       Optional itemType As DropDownButtonMenuItemType = DropDownButtonMenuItemType.Standard,
+                       Optional securityGroup As String = Nothing, Optional enableColumn As Object = Nothing)
             Me.ActionName = actionName
             Me.Caption = caption
             Me.ItemType = itemType

@@ -1472,21 +1472,21 @@ Namespace Asset.Details
         ' Colours are reset first, so a record with no traffic light does not keep the previous
         ' record's colours.
         .AssetMatchTypeNameTextBox.ForeColor = Nothing
-        .AssetMatchTypeNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(TrafficLightID.None)
+        .AssetMatchTypeNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(GALROREN.Common.DAL.Constants.Enums.TrafficLight.None)
         If .AssetMatchTypeTrafficLightID IsNot Nothing Then
           .AssetMatchTypeNameTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(.AssetMatchTypeTrafficLightID)
           .AssetMatchTypeNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(.AssetMatchTypeTrafficLightID)
         End If
         .AssetMatchTypeNameTextBox.ControlPermissions.ApplyPermissionType()
         .AssetStatusNameTextBox.ForeColor = Nothing
-        .AssetStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(TrafficLightID.None)
+        .AssetStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(GALROREN.Common.DAL.Constants.Enums.TrafficLight.None)
         If .TrafficLightID IsNot Nothing Then
           .AssetStatusNameTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(.TrafficLightID)
           .AssetStatusNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(.TrafficLightID)
         End If
         .AssetStatusNameTextBox.ControlPermissions.ApplyPermissionType()
         .WorkflowTypeNameTextBox.ForeColor = Nothing
-        .WorkflowTypeNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(TrafficLightID.None)
+        .WorkflowTypeNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(GALROREN.Common.DAL.Constants.Enums.TrafficLight.None)
         If .WorkflowTypeTrafficLightID IsNot Nothing Then
           .WorkflowTypeNameTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(.WorkflowTypeTrafficLightID)
           .WorkflowTypeNameTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(.WorkflowTypeTrafficLightID)

@@ -38,12 +38,12 @@ Namespace Asset.Details
               Return New CustomMethodError(cacheItem)
             End If
 
-            Dim inStock As DataTable = cacheItem.Data.Filter(Silos.SalesOrderLine_SimpleList.Fields.ISINSTOCK, True)
+            Dim inStock As DataTable = GeneralHelpers.Filter(cacheItem.Data, DAL.Silos.SalesOrderLine_SimpleList.Fields.ISINSTOCK, True)
 
             ' A single in-stock line is chosen automatically. With zero or several, the screen's
             ' own order line is used, and failing that the first item.
             If inStock.IsSingleRow Then
-              .AssetStorage_SalesOrderLineIDFilterComboBox.SelectedValue = inStock.Rows(0).Field(Of Integer?)(Silos.SalesOrderLine_SimpleList.Fields.SALESORDERLINEID)
+              .AssetStorage_SalesOrderLineIDFilterComboBox.SelectedValue = inStock.Rows(0).Field(Of Integer?)(DAL.Silos.SalesOrderLine_SimpleList.Fields.SALESORDERLINEID)
             Else
               If .SalesOrderLineID.HasValue Then
                 .AssetStorage_SalesOrderLineIDFilterComboBox.SelectedValue = .SalesOrderLineID
@@ -155,9 +155,9 @@ Namespace Asset.Details
           Return New CustomMethodSingleRowDataError(procResult)
         End If
 
-        Dim jobHelperResult As JobHelperResult = New BlobStorageHelper().DownloadFile(fileStorageName:=procResult.Data.Rows(0).Field(Of String)(Silos.SalesOrderLineFile.Fields.FILESTORAGENAME),
-                                                                                      fileFullName:=procResult.Data.Rows(0).Field(Of String)(Silos.SalesOrderLineFile.Fields.FILEFULLNAME),
-                                                                                      fileExtension:=procResult.Data.Rows(0).Field(Of String)(Silos.SalesOrderLineFile.Fields.FILEEXTENSION))
+        Dim jobHelperResult As JobHelperResult = New BlobStorageHelper().DownloadFile(fileStorageName:=procResult.Data.Rows(0).Field(Of String)(DAL.Silos.SalesOrderLineFile.Fields.FILESTORAGENAME),
+                                                                                      fileName:=procResult.Data.Rows(0).Field(Of String)(DAL.Silos.SalesOrderLineFile.Fields.FILEFULLNAME),
+                                                                                      fileExtension:=procResult.Data.Rows(0).Field(Of String)(DAL.Silos.SalesOrderLineFile.Fields.FILEEXTENSION))
 
         ' Only a critical error stops the view. Information holds the local path of the downloaded
         ' file.
@@ -168,7 +168,7 @@ Namespace Asset.Details
         Dim fileInfo As New IO.FileInfo(jobHelperResult.Information)
         ' The local copy is marked read-only before it is opened.
         fileInfo.IsReadOnly = True
-        Helpers.MainFormHelpers.ViewItem(path:=jobHelperResult.Information)
+        GALROREN.Main.MainFormHelpers.ViewItem(jobHelperResult.Information)
 
         Return New CustomMethodSuccess()
 

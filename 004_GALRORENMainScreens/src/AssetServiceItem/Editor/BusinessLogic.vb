@@ -850,7 +850,7 @@ Public Class BusinessLogic
             .AssetServiceItemStatusNameTextBox.ForeColor = System.Drawing.Color.Empty
             ' Both boxes are reset to the None colours first, so an item without
             ' CompositeTrafficLightID does not keep the colours of the item shown before it.
-            .AssetServiceItemStatusNameTextBox.ReadOnlyBackColor = GALROREN.Common.Helpers.TrafficLightHelper.TrafficLightBGColour(TrafficLightID.None)
+            .AssetServiceItemStatusNameTextBox.ReadOnlyBackColor = GALROREN.Common.Helpers.TrafficLightHelper.TrafficLightBGColour(GALROREN.Common.DAL.Constants.Enums.TrafficLight.None)
             If .CompositeTrafficLightID.HasValue Then
                 .AssetServiceItemStatusNameTextBox.ForeColor = GALROREN.Common.Helpers.TrafficLightHelper.TrafficLightFGColour(.CompositeTrafficLightID.Value)
                 .AssetServiceItemStatusNameTextBox.ReadOnlyBackColor = GALROREN.Common.Helpers.TrafficLightHelper.TrafficLightBGColour(.CompositeTrafficLightID.Value)
@@ -858,7 +858,7 @@ Public Class BusinessLogic
             .AssetServiceItemStatusNameTextBox.ControlPermissions.ApplyPermissionType()
             ' full name
             .ServiceItemFullNameTextBox.ForeColor = System.Drawing.Color.Empty
-            .ServiceItemFullNameTextBox.ReadOnlyBackColor = GALROREN.Common.Helpers.TrafficLightHelper.TrafficLightBGColour(TrafficLightID.None)
+            .ServiceItemFullNameTextBox.ReadOnlyBackColor = GALROREN.Common.Helpers.TrafficLightHelper.TrafficLightBGColour(GALROREN.Common.DAL.Constants.Enums.TrafficLight.None)
             If .CompositeTrafficLightID.HasValue Then
                 .ServiceItemFullNameTextBox.ForeColor = GALROREN.Common.Helpers.TrafficLightHelper.TrafficLightFGColour(.CompositeTrafficLightID.Value)
                 .ServiceItemFullNameTextBox.ReadOnlyBackColor = GALROREN.Common.Helpers.TrafficLightHelper.TrafficLightBGColour(.CompositeTrafficLightID.Value)

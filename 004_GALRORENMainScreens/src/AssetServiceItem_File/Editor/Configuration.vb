@@ -97,7 +97,7 @@ Public Class Configuration : Inherits RalnoRo.WinForms.Base.Configuration
 
     'If user has Access Denied permissions on any security groups associated to this screen
     '    then abort loading the screen
-    If WFSV.CurrentUser.SecurityContext.GetPermissionType("Asset Processing", False) = PermissionType.AccessDenied Then
+    If WFSV.CurrentUser.SecurityContext.GetPermissionType("Asset Processing", False) = RalnoRo.WinForms.Security.PermissionType.AccessDenied Then
       AccessDenied(
          String.Format("User has Access Denied permission for {0} Security Group", "Asset Processing"),
          "You do not have permission to access to this screen",
@@ -149,7 +149,7 @@ Public Class Configuration : Inherits RalnoRo.WinForms.Base.Configuration
     ' Caches and grid are cleared with events suppressed so handlers do not react to the emptied
     ' grid. The flag must be restored before Refresh binds the new data.
     WFSV.IsSuppressEvents = True
-    Me.SCREENDATA.CacheItem = Nothing
+    SCREENDATA.CacheItem = Nothing
     Grid_DATA.CacheItem = Nothing
     Me.Fields.Grid.Clear()
     WFSV.IsSuppressEvents = False
@@ -437,7 +437,7 @@ Public Class DataBinder
             Throw New ScreenDataException(Grid_DATA.CacheItem)
           End If
           '   load listn into a data table and set to grid
-          .Grid.ControlPermissions.RuntimePermissionType = PermissionType.AccessGranted
+          .Grid.ControlPermissions.RuntimePermissionType = RalnoRo.WinForms.Security.PermissionType.AccessGranted
 
           Dim dt As DataTable = Grid_DATA.CacheItem.Data
 
@@ -512,9 +512,9 @@ Public Class DataBinder
             ' The error button column is shown read-only only when at least one error row was
             ' placed on the grid. When every error row failed to match, it stays hidden.
             If .Grid.ErrorData.Rows.Count > failedErrorRows.Count Then
-              Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.[ReadOnly]
+              Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.[ReadOnly]
             Else
-              Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.AccessDenied
+              Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.AccessDenied
             End If
 
             ' The grid stays dirty while errors are carried over. Grid_Save does nothing unless
@@ -523,7 +523,7 @@ Public Class DataBinder
 
           Else
 
-            Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.AccessDenied
+            Fields.Grid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.AccessDenied
             .Grid.IsDirty = False
 
           End If
@@ -534,10 +534,10 @@ Public Class DataBinder
 
           .Grid.RefreshGrid(dt)
 
-          .Grid.ControlPermissions.DesignPermissionType = PermissionType.AccessGranted
+          .Grid.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.AccessGranted
         Else
           ' Without an item ID the grid is hidden entirely rather than shown empty.
-          .Grid.ControlPermissions.DesignPermissionType = PermissionType.AccessDenied
+          .Grid.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.AccessDenied
         End If
 
         .Grid.ControlPermissions.ApplyPermissionType()

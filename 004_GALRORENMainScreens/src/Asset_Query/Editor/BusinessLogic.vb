@@ -115,103 +115,103 @@ Public Class BusinessLogic
 
             With _cfg.Fields
                 If .AssetID IsNot Nothing Then
-                    .AssetMatchTypeTrafficLightID = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Integer?)(DataLayer.Silos.Asset_Query.Fields.ASSETMATCHTYPETRAFFICLIGHTID)
+                    .AssetMatchTypeTrafficLightID = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Integer?)(DAL.Silos.Asset_Query.Fields.ASSETMATCHTYPETRAFFICLIGHTID)
                 Else
                     .AssetMatchTypeTrafficLightID = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
                     ' These flags choose which editor the stock-location button opens.
-                    .IsConveyor = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Boolean)(DataLayer.Silos.Asset_Query.Fields.ISCONVEYOR)
+                    .IsConveyor = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Boolean)(DAL.Silos.Asset_Query.Fields.ISCONVEYOR)
                 Else
                     .IsConveyor = False
                 End If
                 If .AssetID IsNot Nothing Then
-                    .IsInStock = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Boolean)(DataLayer.Silos.Asset_Query.Fields.ISINSTOCK)
+                    .IsInStock = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Boolean)(DAL.Silos.Asset_Query.Fields.ISINSTOCK)
                 Else
                     .IsInStock = False
                 End If
                 If .AssetID IsNot Nothing Then
-                    .IsNotConveyor = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Boolean)(DataLayer.Silos.Asset_Query.Fields.ISNOTCONVEYOR)
+                    .IsNotConveyor = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Boolean)(DAL.Silos.Asset_Query.Fields.ISNOTCONVEYOR)
                 Else
                     .IsNotConveyor = False
                 End If
                 If .AssetID IsNot Nothing Then
-                    .SalesOrderLineID = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Integer?)(DataLayer.Silos.Asset_Query.Fields.SALESORDERLINEID)
+                    .SalesOrderLineID = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Integer?)(DAL.Silos.Asset_Query.Fields.SALESORDERLINEID)
                 Else
                     .SalesOrderLineID = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .TrafficLightID = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Integer?)(DataLayer.Silos.Asset_Query.Fields.TRAFFICLIGHTID)
+                    .TrafficLightID = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Integer?)(DAL.Silos.Asset_Query.Fields.TRAFFICLIGHTID)
                 Else
                     .TrafficLightID = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .AssetMatchTypeNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.ASSETMATCHTYPENAME)
+                    .AssetMatchTypeNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.ASSETMATCHTYPENAME)
                 Else
                     .AssetMatchTypeNameTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .AssetSerialNoTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.ASSETSERIALNO)
+                    .AssetSerialNoTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.ASSETSERIALNO)
                 Else
                     .AssetSerialNoTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .AssetStatusNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.ASSETSTATUSNAME)
+                    .AssetStatusNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.ASSETSTATUSNAME)
                 Else
                     .AssetStatusNameTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .CompositeOwnerClientNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.COMPOSITEOWNERCLIENTNAME)
+                    .CompositeOwnerClientNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.COMPOSITEOWNERCLIENTNAME)
                 Else
                     .CompositeOwnerClientNameTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .ConsignmentClientNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.CONSIGNMENTCLIENTNAME)
+                    .ConsignmentClientNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.CONSIGNMENTCLIENTNAME)
                 Else
                     .ConsignmentClientNameTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .DispatchOrderNoTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Integer?)(DataLayer.Silos.Asset_Query.Fields.DISPATCHORDERNO)
+                    .DispatchOrderNoTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Integer?)(DAL.Silos.Asset_Query.Fields.DISPATCHORDERNO)
                 Else
                     .DispatchOrderNoTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .InStockHandlingUnitStockLocationNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.INSTOCKHANDLINGUNITSTOCKLOCATIONNAME)
+                    .InStockHandlingUnitStockLocationNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.INSTOCKHANDLINGUNITSTOCKLOCATIONNAME)
                 Else
                     .InStockHandlingUnitStockLocationNameTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .InStockStockLocationFullNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.INSTOCKSTOCKLOCATIONFULLNAME)
+                    .InStockStockLocationFullNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.INSTOCKSTOCKLOCATIONFULLNAME)
                 Else
                     .InStockStockLocationFullNameTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .InStockStockLocationStockLocationNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.INSTOCKSTOCKLOCATIONSTOCKLOCATIONNAME)
+                    .InStockStockLocationStockLocationNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.INSTOCKSTOCKLOCATIONSTOCKLOCATIONNAME)
                 Else
                     .InStockStockLocationStockLocationNameTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .LocationNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.LOCATIONNAME)
+                    .LocationNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.LOCATIONNAME)
                 Else
                     .LocationNameTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .ModelGroupNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.MODELGROUPNAME)
+                    .ModelGroupNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.MODELGROUPNAME)
                 Else
                     .ModelGroupNameTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .ReturnReasonNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.RETURNREASONNAME)
+                    .ReturnReasonNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.RETURNREASONNAME)
                 Else
                     .ReturnReasonNameTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .SalesOrderNoTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Integer?)(DataLayer.Silos.Asset_Query.Fields.SALESORDERNO)
+                    .SalesOrderNoTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of Integer?)(DAL.Silos.Asset_Query.Fields.SALESORDERNO)
                 Else
                     .SalesOrderNoTextBox.Value = Nothing
                 End If
                 If .AssetID IsNot Nothing Then
-                    .ServiceContractFullNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DataLayer.Silos.Asset_Query.Fields.SERVICECONTRACTFULLNAME)
+                    .ServiceContractFullNameTextBox.Value = APSV_DataLayer.Asset_Query.[Get](.AssetID).GetSingleValue(Of String)(DAL.Silos.Asset_Query.Fields.SERVICECONTRACTFULLNAME)
                 Else
                     .ServiceContractFullNameTextBox.Value = Nothing
                 End If

@@ -61,7 +61,7 @@ Public Class CustomMethods
                 End If
 
                 If simpleSearchInfo.IsSingleRow Then
-                    .AssetID = simpleSearchInfo.Data.Rows(0).Field(Of Integer?)(DataLayer.Silos.Asset_SimpleSearch.Fields.ASSETID)
+                    .AssetID = simpleSearchInfo.Data.Rows(0).Field(Of Integer?)(DAL.Silos.Asset_SimpleSearch.Fields.ASSETID)
 
                 ElseIf simpleSearchInfo.IsEmpty Then
                     ' no records

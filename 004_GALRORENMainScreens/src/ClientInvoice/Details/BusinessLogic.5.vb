@@ -726,7 +726,7 @@ Partial Public Class BusinessLogic
         Finally
             ' This runs in Finally, so the screen's critical-error handling runs after either
             ' Catch has marked the configuration for abort and close.
-            If _cfg.IsAbortAndClose Then Call Main.MainForm.ScreenCriticalError(_cfg)
+            If _cfg.IsAbortAndClose Then Call MainForm.ScreenCriticalError(_cfg)
         End Try
 
     End Sub

@@ -109,11 +109,6 @@ Namespace ClientInvoice.Details
             Public Shared Property ShortDescription As GridColumn
             Public Shared Property ItemQty As GridColumn
             Public Shared Property ItemPrice As GridColumn
-            Public Shared Property PreSeparator135297 As GridColumn
-            Public Shared Property LinePriceExcVat As GridColumn
-
-            Public Shared Property EditClientInvoiceDebitLineButton As GridColumn
-            Public Shared Property DeleteButton As GridColumn
 
         End Structure
 

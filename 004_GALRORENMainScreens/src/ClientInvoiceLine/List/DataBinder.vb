@@ -104,7 +104,7 @@ Namespace ClientInvoiceLine.List
                                     ' The text is cut from its first "*", so the error text is
                                     ' expected to contain one. For example, "Save failed * Price
                                     ' missing" is listed as "* Price missing".
-                                    errorList.Add($"{Fields.Grid_Columns.ClientInvoiceLineID.ColumnName}: {clientInvoiceLineID}{vbCrLf}{errorText.Substring(errorText.IndexOf("*"c))}{Constants.vbCrLf}" & "")
+                                    errorList.Add($"{Fields.Grid_Columns.ClientInvoiceLineID.ColumnName}: {clientInvoiceLineID}{vbCrLf}{errorText.Substring(errorText.IndexOf("*"c))}{vbCrLf}" & "")
                                 Else
                                     ' Only the first matching row is used. Its loaded values are
                                     ' replaced by the error row's values, so the user's unsaved
@@ -238,7 +238,7 @@ Namespace ClientInvoiceLine.List
 
                                 If matched.Any = False Then
                                     Dim errorText = errorRow.Field(Of String)(Fields.ClientInvoiceLine_ExportGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
-                                    errorList.Add($"{Fields.ClientInvoiceLine_ExportGrid_Columns.ClientPriceID.ColumnName}: {ClientPriceID}{vbCrLf}{errorText.Substring(errorText.IndexOf("*"c))}{Constants.vbCrLf}" & "")
+                                    errorList.Add($"{Fields.ClientInvoiceLine_ExportGrid_Columns.ClientPriceID.ColumnName}: {ClientPriceID}{vbCrLf}{errorText.Substring(errorText.IndexOf("*"c))}{vbCrLf}" & "")
                                 Else
                                     dt.Rows(dt.Rows.IndexOf(matched(0))).ItemArray = errorRow.ItemArray
                                 End If

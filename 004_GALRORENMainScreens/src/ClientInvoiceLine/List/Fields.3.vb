@@ -354,11 +354,6 @@ Namespace ClientInvoiceLine.List
 
         End Sub
 
-        ''' <summary>
-        ''' Field initialisers run before the constructor body, so this value is already set while
-        ''' the controls above are built. It is public and writable.
-        ''' </summary>
-        Public AppScreenID As Integer? = 5869
 
     End Class
 End Namespace

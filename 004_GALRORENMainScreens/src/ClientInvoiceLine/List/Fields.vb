@@ -32,9 +32,10 @@ Namespace ClientInvoiceLine.List
         Public Property Filter_ValidationLabel As Label
 
         ''' <summary>
-        ''' Nullable, so Nothing stands for no screen ID rather than zero.
+        ''' Nullable, so Nothing stands for no screen ID rather than zero. The initialiser runs before
+        ''' the constructor body, so the value is already set while the controls are built.
         ''' </summary>
-        Public Property AppScreenID As Integer?
+        Public Property AppScreenID As Integer? = 5869
         Public Property Tabs As TabStrip
         Public Property GridTab As Tab
         Public Property ExportClientInvoiceLineButton As Button

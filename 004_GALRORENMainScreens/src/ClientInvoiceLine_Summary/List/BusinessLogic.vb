@@ -249,7 +249,7 @@ Namespace ClientInvoiceLine_Summary.List
                 ' The From date defaults to the first day of the current month by stepping back
                 ' (Day - 1) days from SysDate. On the 17th that is 16 days back, giving the 1st;
                 ' on the 1st it steps back 0 days. The time part of SysDate is kept.
-                .ProcessedFromDateFilterDatePicker.Value = APSV.SysDate.AddDays((APSV.SysDate.Day - 1) * -1)
+                .ProcessedFromDateFilterDatePicker.Value = APSV.SysDate.Value.AddDays((APSV.SysDate.Value.Day - 1) * -1)
                 .ProcessedToDateFilterDatePicker.Value = APSV.SysDate
                 .InvoiceLineTypeIDFilterComboBox.SelectedValue = Nothing
                 ' The invoice filter is held twice, as the ID used by queries and export and as

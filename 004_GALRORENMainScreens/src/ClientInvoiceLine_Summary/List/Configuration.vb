@@ -370,6 +370,14 @@ Public Class Configuration
   ''' The collapse button is denied while the content is hidden, so the filter panel cannot be
   ''' collapsed with nothing to show.
   ''' </summary>
+  ''' <summary>
+  ''' Recomputes the content panel's visibility from IsFilterButtonClicked, as Initialise does.
+  ''' </summary>
+  Friend Sub SetContentPanelVisibility()
+    Me.IsContentShowing = Me.IsFilterButtonClicked
+    Me.SetContentPanelVisibility(Me.IsContentShowing)
+  End Sub
+
   Friend Sub SetContentPanelVisibility(ByVal isVisible As Boolean)
     With Me.Fields
       Dim contentPanel As RalnoRo.WinForms.Layout.Panels.LayoutPanel = RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)

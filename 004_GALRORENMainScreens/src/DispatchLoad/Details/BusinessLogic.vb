@@ -1542,7 +1542,7 @@ Namespace DispatchLoad.Details
 
         ' A failure here does not stop the method. A message shows only if the result has one, and
         ' the screen is still refreshed.
-        Dim updateDispatchOrderResult As ICustomMethodResult = _cfg.CustomMethods.CompleteDispatchOrders()
+        Dim updateDispatchOrderResult As ICustomMethodResult = _cfg.CustomMethods.CompleteDispatchOrders(Nothing, Nothing)
         If Not updateDispatchOrderResult.Success Then
           allGood = False
 

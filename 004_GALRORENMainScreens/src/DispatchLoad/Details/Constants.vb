@@ -3,6 +3,11 @@ Module Constants
 
 #Region "Tabs"
 
+    ''' <summary>
+    ''' The interaction Configuration passes when a tab's content is refreshed on showing the screen.
+    ''' </summary>
+    Public Const USER_INTERACTION As RalnoRo.WinForms.Constants.UserInteractionType = RalnoRo.WinForms.Constants.UserInteractionType.Refresh
+
     Public Const TAB_MAIN As String = "Main"
     Public Const TAB_STOCKLOCATION_DISPATCHPALLET As String = "StockLocation_DispatchPallet"
     Public Const TAB_SALESORDERLINE As String = "SalesOrderLine"

@@ -109,7 +109,7 @@ Public Class BusinessLogic
             ' F4 highlights whichever filter panel button applies. A zero-width expanded filter
             ' column means the panel is collapsed, so Expand is highlighted.
             If e.KeyCode = Keys.F4 Then
-                If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0.0 Then
+                If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0.0 Then
                     _cfg.Fields.FilterPanelExpandButton.Highlight()
                 Else
                     _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -177,12 +177,12 @@ Public Class BusinessLogic
                 End If
 
 
-            Case m.Grid_Columns.EditStockLocation_AssignDispatchLoadButton.Name
+            Case GRID_EDITSTOCKLOCATION_ASSIGNDISPATCHLOADBUTTON
                 If row.Value(m.Grid_Columns.DispatchLoadID) IsNot Nothing Then
                     App.MainForm.OpenScreen(GetType(StockLocation_AssignDispatchLoad.Details.Configuration), New StockLocation_AssignDispatchLoad.Details.SpawnParameters With {.DispatchLoadID = row.Value(m.Grid_Columns.DispatchLoadID)}, False)
                 End If
 
-            Case m.Grid_Columns.DispatchButton.Name
+            Case GRID_DISPATCHBUTTON
 
                 _cfg.BusinessLogic.Dispatch(row)
 
@@ -261,7 +261,7 @@ Public Class BusinessLogic
 
         App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
         ' After collapsing, focus moves into the content panel.
-        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
+        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
 
     End Sub
 

@@ -96,7 +96,7 @@ Public Class DataBinder
               "Some row error(s) could not be displayed on the grid as the related grid row no longer exists. The related grid row may have been updated or deleted by another user.{0}" &
               "Rows affected:{1}{2}", vbCrLf & vbCrLf, vbCrLf & vbCrLf, String.Join(vbCrLf, rowsNotUpdated.ToArray()))
 
-          WF.Helpers.MessageBoxHelper.ShowOK(message)
+          RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(message)
         End If
 
         ' The error button stays enabled while at least one error row found a place on the grid,

@@ -268,7 +268,7 @@ Namespace DispatchOrder.Details
             With _cfg.Fields
 
                 _cfg.DataBinder.IsDirty = True
-                DispatchOrderFile_RefreshControlPermissions()
+                DispatchOrderFile_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.FileListBox)
 
             End With
 

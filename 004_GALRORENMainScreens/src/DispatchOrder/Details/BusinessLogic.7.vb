@@ -101,7 +101,7 @@ Namespace DispatchOrder.Details
 				' If this is a new record, close the screen instead
 				If Not .DispatchOrderID.HasValue Then
 					_cfg.DataBinder.IsDirty = False
-					Me.Main_RefreshControlPermissions(UserInteractionType.Cancel)
+					Me.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Cancel)
 					MainForm.CloseScreen(_cfg)
 				Else
 					' Grid counts are reset before the reload brings back the last saved values.
@@ -379,7 +379,7 @@ Namespace DispatchOrder.Details
 				' A row without a FileRefID returns a validation result before any data call is
 				' made.
 				If Not fileRefID.HasValue Then
-					Return New CustomMethodValidation(String.Format("{0} downloading the file:{1}{2}{3} This file has no FileRefID",
+					Return New GALROREN.Common.Structures.CustomMethodValidation(String.Format("{0} downloading the file:{1}{2}{3} This file has no FileRefID",
 																	   "An error occurred while",
 																	   vbNewLine,
 																	   vbNewLine,
@@ -388,10 +388,10 @@ Namespace DispatchOrder.Details
 				End If
 
 				result = APSV.DataLayer.FileRef.Get(fileRefID, Nothing)
-				If Not result.Success Then Return New CustomMethodError(result)
+				If Not result.Success Then Return New GALROREN.Common.Structures.CustomMethodError(result)
 				' Exactly one FileRef row is required before the storage names are read from row
 				' 0.
-				If Not GALROREN.Common.Helpers.GeneralHelpers.IsSingleRow(result.Data) Then Return New CustomMethodSingleRowDataError(result)
+				If Not GALROREN.Common.Helpers.GeneralHelpers.IsSingleRow(result.Data) Then Return New GALROREN.Common.Structures.CustomMethodSingleRowDataError(result)
 				Dim JobResult As GALROREN.Common.Structures.JobHelperResult = (New GALROREN.Common.Helpers.BlobStorageHelper(5, Nothing).DownloadFile(result.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.FileRef.Fields.FILESTORAGENAME),
 																																	   result.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.FileRef.Fields.FILENAME),
 																																	   result.Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.FileRef.Fields.FILEEXTENSION),

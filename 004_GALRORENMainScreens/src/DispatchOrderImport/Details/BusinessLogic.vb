@@ -57,7 +57,7 @@ Public Class BusinessLogic
       End Try
       
       
-      App.MainForm.OpenScreen(GetType(DispatchOrder.Details.Configuration), New DispatchOrder.Details.SpawnParameters() With {
+      RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(DispatchOrder.Details.Configuration), New DispatchOrder.Details.SpawnParameters() With {
                               .DispatchOrderID = _cfg.Fields.DispatchOrderID,
                               .IsSalesOrderLineTab = True
                               })
@@ -88,7 +88,7 @@ Public Class BusinessLogic
       
       
       ' Reached only after the import was deleted and this screen was closed by the custom method.
-      App.MainForm.OpenScreen(GetType(DispatchOrder.Details.Configuration), New DispatchOrder.Details.SpawnParameters() With {
+      RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(DispatchOrder.Details.Configuration), New DispatchOrder.Details.SpawnParameters() With {
                               .DispatchOrderID = _cfg.Fields.DispatchOrderID,
                               .IsSalesOrderLineTab = True
                               })
@@ -105,7 +105,7 @@ Public Class BusinessLogic
     With _cfg.Fields
       
       ' *** NAVIGATE TO ANOTHER SCREEN 
-      App.MainForm.OpenScreen(GetType(DispatchOrder.Details.Configuration), New DispatchOrder.Details.SpawnParameters With {.DispatchOrderID = _cfg.Fields.DispatchOrderID})
+      RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(DispatchOrder.Details.Configuration), New DispatchOrder.Details.SpawnParameters With {.DispatchOrderID = _cfg.Fields.DispatchOrderID})
       
     End With
 

@@ -79,7 +79,7 @@ Public Class CustomMethods
       End If
 
      ' This screen is closed before success is returned. The caller then opens the order screen.
-     App.MainForm.CloseScreen(_cfg)
+     RalnoRo.WinForms.Base.App.MainForm.CloseScreen(_cfg)
 
     End With
 
@@ -100,7 +100,7 @@ Public Class CustomMethods
         Return New CustomMethodError(procResult)
       End If
 
-      App.MainForm.CloseScreen(_cfg)
+      RalnoRo.WinForms.Base.App.MainForm.CloseScreen(_cfg)
 
     End With
 

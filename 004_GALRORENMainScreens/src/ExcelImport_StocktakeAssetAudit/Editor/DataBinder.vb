@@ -57,7 +57,7 @@ Public Class DataBinder
 			If .StocktakeID Is Nothing Then
 			Else
 				' The single cached row supplies the full name, which GetScreenSubTitle returns.
-				.StocktakeFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(StockTake.Fields.STOCKTAKEFULLNAME, True)
+				.StocktakeFullName = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockTake.Fields.STOCKTAKEFULLNAME, True)
 			End If
 
 			WFSV.IsSuppressEvents = False

@@ -257,10 +257,9 @@ Namespace ServiceContract.Details
 						End If
 					End If
 
-					' SaveFile is always called, even after a failed grid save, because it comes
-					' first in the AndAlso chain. It receives whether the grid save succeeded.
-					If Me._cfg.DataBinder.SaveFile(continueSave And successState) AndAlso continueSave AndAlso successState Then
-					End If
+					' SaveFile is always called, even after a failed grid save. It receives whether
+					' the grid save succeeded.
+					Me._cfg.DataBinder.SaveFile(continueSave And successState)
 
 					If continueSave And successState Then
 						Me._cfg.Refresh()

@@ -103,7 +103,7 @@ Namespace StocktakeItem.Details
       ' - Should never really get here when a cache item isDirty, but this is up to Refresh etc
       WFSV.IsSuppressEvents = True
       SCREENDATA.CacheItem = Nothing
-      Screens.StocktakeItem.Details.CustomMethods.FILTER_PANEL_DATA.StocktakeStockLocationID_CACHEITEM = Nothing
+      FILTER_PANEL_DATA.StocktakeStockLocationID_CACHEITEM = Nothing
       StocktakeItemGrid_DATA.CacheItem = Nothing
 
       Me.Fields.StocktakeItemGrid.Clear()
@@ -131,12 +131,12 @@ Namespace StocktakeItem.Details
         'Get the initial control values from the cache items. 
         'This does a check if the cache item isValid first, so can be called every time (calling class can check to see if a refresh is needed)
         'Only refresh the controls if the cache item is dirty
-        If Not IsInitialised OrElse DataBinder.IsDirty OrElse Not CustomMethods.SCREENDATA.IsValid Then
+        If Not IsInitialised OrElse DataBinder.IsDirty OrElse Not SCREENDATA.IsValid Then
           DataBinder.RefreshControls()
         End If
 
         'Only refresh the main filters if the cache item is dirty
-        If Not IsInitialised OrElse DataBinder.IsDirty OrElse Not Screens.StocktakeItem.Details.CustomMethods.FILTER_PANEL_DATA.IsValid(Fields) Then
+        If Not IsInitialised OrElse DataBinder.IsDirty OrElse Not FILTER_PANEL_DATA.IsValid(Fields) Then
           DataBinder.RefreshMainFilters()
         End If
 
