@@ -4,7 +4,7 @@ Namespace Silos.AssetServiceItem_List
     ''' Column names expected in the result of usp_GetAssetServiceItem_List. ApplyLinq filters on
     ''' SERVICEITEMTYPEID.
     ''' </summary>
-    Module Fields
+    Public Module Fields
 
         Public ASSETSERVICEITEMID As String = "ASSETSERVICEITEMID"
         Public TRAFFICLIGHTID As String = "TRAFFICLIGHTID"

@@ -23,7 +23,7 @@ Friend Module ClientInvoiceQueryFileGrid_DATA
 
         ' Both checks always run because Or does not short-circuit; an item expiring exactly now
         ' is treated as expired.
-        If Not DataLayer.BaseClasses.ClientInvoiceQueryFile.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now Then
+        If Not DataLayer.ClientInvoiceQueryFile.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now Then
             ' Once cleared, later calls return False without querying the file cache.
             CacheItem = Nothing
             Return False

@@ -131,10 +131,10 @@ Namespace ClientInvoiceQuery.Details
 			With _cfg.Fields
 				Try
 					If .ClientInvoiceQueryID.HasValue Then
-						SCREENDATA.ClientInvoiceQueryFileGrid_DATA.CacheItem = APSV.DataLayer.ClientInvoiceQueryFile.Get(.ClientInvoiceQueryID)
-						If SCREENDATA.ClientInvoiceQueryFileGrid_DATA.CacheItem.Success = False Then Throw New ScreenDataException(SCREENDATA.ClientInvoiceQueryFileGrid_DATA.CacheItem)
+						ClientInvoiceQueryFileGrid_DATA.CacheItem = APSV.DataLayer.ClientInvoiceQueryFile.Get(.ClientInvoiceQueryID)
+						If ClientInvoiceQueryFileGrid_DATA.CacheItem.Success = False Then Throw New ScreenDataException(ClientInvoiceQueryFileGrid_DATA.CacheItem)
 						.ClientInvoiceQueryFileGrid.ControlPermissions.RuntimePermissionType = PermissionType.Normal
-						Dim DataTable As DataTable = SCREENDATA.ClientInvoiceQueryFileGrid_DATA.CacheItem.Data
+						Dim DataTable As DataTable = ClientInvoiceQueryFileGrid_DATA.CacheItem.Data
 						' These columns hold grid state only and do not come from the data layer.
 						DataTable.Columns.Add(New DataColumn(Fields.ClientInvoiceQueryFileGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Boolean)) With {.DefaultValue = True})
 						DataTable.Columns.Add(New DataColumn(Fields.ClientInvoiceQueryFileGrid_Columns.COLUMN_ISDELETED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
@@ -188,16 +188,16 @@ Namespace ClientInvoiceQuery.Details
 							' the error button shows read-only. If all 3 were missing, it is
 							' hidden.
 							If .ClientInvoiceQueryFileGrid.ErrorData.Rows.Count > customErrMsg.Count Then
-								.ClientInvoiceQueryFileGrid_COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
+								Fields.ClientInvoiceQueryFileGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
 							Else
-								.ClientInvoiceQueryFileGrid_COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.None
+								Fields.ClientInvoiceQueryFileGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.None
 							End If
 							' The grid stays dirty so the failed rows are still pending for the
 							' next save.
 							.ClientInvoiceQueryFileGrid.IsDirty = True
 
 						Else
-							.ClientInvoiceQueryFileGrid_COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.None
+							Fields.ClientInvoiceQueryFileGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.None
 							.ClientInvoiceQueryFileGrid.IsDirty = False
 						End If
 

@@ -26,7 +26,7 @@ Module SCREENDATA
 
         ' Or does not short-circuit, so CacheExists runs even for expired items; an expiry equal
         ' to the current time already counts as expired.
-        If Not DataLayer.BaseClasses.ClientInvoiceQuery.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now Then
+        If Not DataLayer.ClientInvoiceQuery.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now Then
             ' Once cleared, later calls stop at the null check.
             CacheItem = Nothing
             Return False

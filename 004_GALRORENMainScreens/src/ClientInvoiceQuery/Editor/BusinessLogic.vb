@@ -196,10 +196,10 @@ Namespace ClientInvoiceQuery.Editor
         ''' </summary>
         Protected Function GetState() As State
             With _cfg.Fields
-                Return New State(isAdd:=Not .ClientInvoiceQueryID.HasValue,
-                                 isEdit:=.ClientInvoiceQueryID.HasValue,
-                                 hasDebitOrCreditLine:=GeneralHelpers.ExactMatch(Of Boolean?)(.HasDebitOrCreditLine, True),
-                                 isClosed:=GeneralHelpers.ExactMatch(Of Boolean?)(.IsClosed, True)
+                Return New State(Add:=Not .ClientInvoiceQueryID.HasValue,
+                                 Edit:=.ClientInvoiceQueryID.HasValue,
+                                 hasDebitOrCreditLine:=GeneralHelpers.ExactMatch(Of Boolean)(.HasDebitOrCreditLine, True),
+                                 isClosed:=GeneralHelpers.ExactMatch(Of Boolean)(.IsClosed, True)
                                  )
             End With
         End Function
@@ -284,7 +284,7 @@ Namespace ClientInvoiceQuery.Editor
                         Try
                             _cfg.CustomMethodResult = _cfg.CustomMethods.Main_PreSave(sender, e)
                             If Not _cfg.CustomMethodResult.Success Then
-                                If _cfg.CustomMethodResult.HasMessage Then MessageBoxHelper.ShowOK(Message:=_cfg.CustomMethodResult.UserMessage)
+                                If _cfg.CustomMethodResult.HasMessage Then MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
                                 Exit Sub
                             End If
                         Catch ex As Exception
