@@ -6152,25 +6152,6 @@ RETURNS SETOF dbo."usp_getfailurecategory_byserviceitem_row" LANGUAGE sql STABLE
     ORDER BY t."failurecategoryid"
 $$;
 
--- Silos/FailureCategory_List
-CREATE TYPE dbo."usp_getfailurecategory_list_row" AS ("failurecategoryid" integer, "failurecategoryname" text, "failurecategoryshortdesc" text, "failurecode" text, "isactive" boolean, "serviceitemtypeid" integer, "failurecategorydesc" text, "serviceitemtypename" text, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean);
-CREATE FUNCTION dbo."usp_getfailurecategory_list"()
-RETURNS SETOF dbo."usp_getfailurecategory_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."failurecategoryid",
-           t."failurecategoryname",
-           t."failurecategoryshortdesc",
-           t."failurecode",
-           t."isactive",
-           t."serviceitemtypeid",
-           t."failurecategorydesc",
-           (SELECT x."serviceitemtypename" FROM dbo."serviceitemtype" x WHERE x."serviceitemtypeid" = t."serviceitemtypeid"),
-           t."isinvoiceasmajorrepair",
-           t."isinvoiceaspaintrepairboss",
-           t."isinvoiceaspaintrepaircannister"
-    FROM dbo."failurecategory" t
-    ORDER BY t."failurecategoryid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- FailureType
 -- ----------------------------------------------------------------------------------------------------

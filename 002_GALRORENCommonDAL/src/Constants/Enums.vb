@@ -897,6 +897,14 @@ Namespace Constants
             OnAnotherDispatchOrder = 11
         End Enum
 
+        ''' <summary>
+        ''' Layer counts a stock cage is given by default (SalesOrderLine_CheckIn: a gas regulator with
+        ''' no suggested stock cage starts with one layer). The value is the number of layers.
+        ''' </summary>
+        Public Enum StockLayer
+            Layers1 = 1
+        End Enum
+
         Public Enum StockLocationType
             StockLocation = 1
             DeliveryPallet = 2

@@ -148,6 +148,7 @@ Namespace Constants
         NonEditable = View
         [ReadOnly] = View
         FileList = FileListBox
+        Data = DataLoad
         DataSave = Save
         Saved = Save
     End Enum

@@ -16,6 +16,18 @@ Namespace Layout.Tabs
 
         Public Property Name As String
         Public Property Caption As String
+        ''' <summary>The key a TabStrip knows the tab by (SelectedTab returns it): its Name.</summary>
+        Public ReadOnly Property Key As String
+            Get
+                Return Name
+            End Get
+        End Property
+        ''' <summary>The kind of record the tab shows, as the security group its permission is read from.</summary>
+        Public ReadOnly Property RecordType As String
+            Get
+                Return ControlPermissionHelper.SecurityGroup
+            End Get
+        End Property
         ''' <summary>The window that shows this tab, once added to the strip's dock.</summary>
         Public Property Window As TabWindow
         Friend Property Strip As TabStrip

@@ -288,7 +288,7 @@ Namespace AssetServiceItem.Editor
 
 				IsContentShowing = True
 
-				_businessLogic.Main_RefreshControlPermissions(UserInteractionType.Data)
+				_businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Data)
 
 				Fields.HeaderPanelSubTitleLabel.Caption = Me.DataBinder.GetScreenSubTitle()
 

@@ -363,7 +363,7 @@ Public Class CustomMethods : Inherits RalnoRo.WinForms.Base.CustomMethods
 
 #Region "Business Logic"
 
-  Friend Function CalcProcessed(ByVal sender As Object, ByVal e As KeyEventArgs) As ICustomMethodResult
+  Friend Function CalcProcessed(ByVal sender As Object, Optional ByVal e As KeyEventArgs = Nothing) As ICustomMethodResult
 
     With _cfg.Fields
 

@@ -52,7 +52,7 @@ Namespace AssetServiceItem.Editor
 				'Load the actual screen data
 				If .AssetServiceItemID.HasValue Then
 
-					Dim CI As CacheItem = AssetServiceItem.Get(.AssetServiceItemID)
+					Dim CI As CacheItem = APSV.DataLayer.AssetServiceItem.Get(.AssetServiceItemID)
 
 					If Not CI.Success Then
 						Throw New ScreenDataException(CI)
@@ -204,7 +204,7 @@ Namespace AssetServiceItem.Editor
 
 				' The list is loaded before SelectedValue is set below, so the stored answer ID
 				' has an entry to match.
-				SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM = YNAnswer_YesNo.Get()
+				SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM = APSV.DataLayer.YNAnswer_YesNo.Get()
 				If Not SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM.Success Then Throw New ScreenDataException(SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM)
 				.CannibalisePartsYNAnswerIDComboBox.Initialize(SCREENDATA.CannibalisePartsYNAnswerIDComboBox_CACHEITEM.Data, YNAnswer_YesNo.Fields.YNANSWERID, YNAnswer_YesNo.Fields.YNANSWERNAME)
 				If .AssetServiceItemID.HasValue Then .CannibalisePartsYNAnswerIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.CANNIBALISEPARTSYNANSWERID, True)
@@ -230,7 +230,7 @@ Namespace AssetServiceItem.Editor
 
 				' Same ordering as the cannibalise combo: the pass/fail list is loaded first, then
 				' the saved answer is selected.
-				SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM = YNAnswer_PassFail.Get()
+				SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM = APSV.DataLayer.YNAnswer_PassFail.Get()
 				If Not SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM.Success Then Throw New ScreenDataException(SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM)
 				.RepairSuccessYNAnswerIDComboBox.Initialize(SCREENDATA.RepairSuccessYNAnswerIDComboBox_CACHEITEM.Data, YNAnswer_PassFail.Fields.YNANSWERID, YNAnswer_PassFail.Fields.YNANSWERNAME)
 				If .AssetServiceItemID.HasValue Then .RepairSuccessYNAnswerIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetServiceItem.Fields.REPAIRSUCCESSYNANSWERID, True)
@@ -298,7 +298,7 @@ Namespace AssetServiceItem.Editor
 
 				' Arguments are positional and must follow the parameter order of
 				' AssetServiceItem.Save.
-				Dim CP As ProcResult = AssetServiceItem.Save(.AssetServiceItemID, .NotesTextBox.Value, .RepairSuccessYNAnswerIDComboBox.SelectedValue, .SoftwareCodeTextBox.Value, .PostTestResultTextTextBox.Value, .PreTestResultTextTextBox.Value, .CompositeFailureCodeTextBox.Value, .CannibalisePartsYNAnswerIDComboBox.SelectedValue, .SIMIMEINoTextBox.Value, Nothing)
+				Dim CP As ProcResult = APSV.DataLayer.AssetServiceItem.Save(.AssetServiceItemID, .NotesTextBox.Value, .RepairSuccessYNAnswerIDComboBox.SelectedValue, .SoftwareCodeTextBox.Value, .PostTestResultTextTextBox.Value, .PreTestResultTextTextBox.Value, .CompositeFailureCodeTextBox.Value, .CannibalisePartsYNAnswerIDComboBox.SelectedValue, .SIMIMEINoTextBox.Value, Nothing)
 
 				If CP.Success Then
 					' The screen takes the ID returned by the save, so later loads and saves use

@@ -35,7 +35,7 @@ Namespace Client.Details
                 If Not _cfg.ModelGroup_RepatAssetTab_IsInitialised Then
                     ' Defaults are applied only on the first refresh, so later refreshes keep
                     ' whatever the user has since ticked.
-                    f.ModelGroup_RepatAsset_IsRepatAssetModelGroupFilter.IsChecked = True
+                    f.ModelGroup_RepatAsset_IsRepatAssetModelGroupFilter = True
                 End If
 
                 '
@@ -71,7 +71,7 @@ Namespace Client.Details
 				' Initialise UI Filters 
 				'
 				If Not _cfg.ModelGroupItem_RepatAssetTab_IsInitialised Then
-					f.ModelGroupItem_RepatAsset_IsRepatAssetModelGroupFilter.IsChecked = True
+					f.ModelGroupItem_RepatAsset_IsRepatAssetModelGroupFilter = True
 				End If
 
 				TAB_MODELGROUPITEM_REPATASSET_FILTER_DATA.AssetTypeID_CACHEITEM = APSV.DataLayer.AssetType_SimpleList.Get()

@@ -6,7 +6,6 @@ Imports Telerik.WinControls.UI
 
 Namespace Client.Details
     Partial Public Class View
-        Inherits HostView
 
         ''' <summary>
         ''' Builds the asset-model panel. The index-based lookups below (sections(0),

@@ -72,7 +72,7 @@ Namespace ClientInvoice.List
             ' this call.
             Me.ClearAbortAndClose()
 
-            Me.ScreenName = Me.ScreenName(withParameters:=False)
+            Me.ScreenName = "ClientInvoice.List"
             Me.ScreenTitle = "Client Statements/Invoices"
 
             'Access Denied

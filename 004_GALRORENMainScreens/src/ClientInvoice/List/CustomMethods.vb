@@ -19,7 +19,7 @@ Public Class CustomMethods
     ''' </summary>
     Friend Function ClientInvoice_RefreshButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) As GALROREN.Common.Structures.ICustomMethodResult
 
-        Dim flds As V_GeneralInvoiceList = _cfg.Fields
+        Dim flds As Fields = _cfg.Fields
 
         If MessageBoxHelper.ShowYesNo("Are you sure you want to Generate General Invoicing Invoice(s)?") = DialogResult.Yes Then
 

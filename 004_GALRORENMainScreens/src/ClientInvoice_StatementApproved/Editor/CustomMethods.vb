@@ -109,24 +109,24 @@ Namespace ClientInvoice_StatementApproved.Editor
                 '------------ capture a reference for the file that is to be uploaded
                 Dim procResult = DataLayer.FileRef.Save(fileInfo.Checksum, IO.Path.GetExtension(fileInformation.Item2), IO.Path.GetFileNameWithoutExtension(fileInformation.Item2), , fields.FileSubTypeID, , fileInfo.FileSizeMB, fields.ClientID)
                 If Not procResult.Success Then
-                    LogScreenProcResultError(procResult)
+                    MainForm.LogScreenProcResultError(procResult)
                     UpdateErrorList.Add($"An error occurred while saving the File Ref record for '{IO.Path.GetFileName(fileInformation.Item2)}':{vbNewLine}{procResult.ErrorMessage}")
                     Continue For
                 End If
                 Dim fileRefID = procResult.ReturnValue
 
                 '------------ upload the file to blob storage and save the file to the server
-                Dim fileSubType = CType(fields.FileSubTypeID.Value, FileSubType)
+                Dim fileSubType = CType(fields.FileSubTypeID.Value, GALROREN.Common.DAL.Constants.Enums.FileSubType)
                 ' Only a critical error skips the file; its FileRef row stays saved.
                 If New BlobStorageHelper(Config.AzureContainer.InvoicingDocuments).UploadFile(fileRefID.ToString(), fileInformation.Item2, , New List(Of BlobStorageHelper.MetadataItem) From {New BlobStorageHelper.MetadataItem("FileSubType", fileSubType.ToString)}).IsCriticalError Then
                     UpdateErrorList.Add($"An error occurred while uploading '{IO.Path.GetFileName(fileInformation.Item2)}', please try again.")
                     Continue For
                 End If
                 ' Links the uploaded file to the invoice only after the upload succeeded.
-                procResult = DataLayer.ClientInvoiceFile.Save(, fields.ClientInvoiceID, fileRefID, fields.IsClientVisible.Value, fields.IsInvoice.Value, fields.IsStatement.Value)
+                procResult = DataLayer.ClientInvoiceFile.Save(Nothing, fields.ClientInvoiceID, fileRefID, fields.IsClientVisible.Value, fields.IsInvoice.Value, fields.IsStatement.Value)
                 If Not procResult.Success Then
                     ' Validation failures are reported but not logged.
-                    If procResult.IsNotValidation Then LogScreenProcResultError(procResult)
+                    If procResult.IsNotValidation Then MainForm.LogScreenProcResultError(procResult)
                     UpdateErrorList.Add($"An error occurred while saving '{IO.Path.GetFileName(fileInformation.Item2)}':{vbNewLine}{procResult.ErrorMessage}")
                 End If
             Next

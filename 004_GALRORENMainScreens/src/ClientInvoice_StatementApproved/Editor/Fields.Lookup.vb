@@ -12,7 +12,7 @@ Partial Public Class Fields
     ''' Builds every control up front, so all of these properties are non-null once construction
     ''' ends.
     ''' </summary>
-    Public Sub New(configuration As GALROREN.Main.Screens.Classic.Editors.Configuration)
+    Public Sub New(configuration As Configuration)
         _cfg = configuration
 
         ' Panel Header Labels

@@ -670,8 +670,8 @@ Namespace ClientPrice.Details
             ' IsNew and IsEdit depend only on whether ClientPriceID has a value, so exactly one of
             ' them is True.
             Return New State( _
-                               IsNew:=Not .ClientPriceID.HasValue _
-                             , IsEdit:=.ClientPriceID.HasValue _
+                               Add:=Not .ClientPriceID.HasValue _
+                             , Edit:=.ClientPriceID.HasValue _
                              , IsCostPlus:=.IsCostPlus.ExactMatch(True) _
                              , IsNotCostPlus:=.IsNotCostPlus.ExactMatch(True) _
                         )

@@ -28,7 +28,7 @@ Module FILTER_PANEL_DATA
     ''' without editing permission are skipped, so their items may be Nothing or stale. Checks stop
     ''' at the first failure, so later stale items are not cleared on that call.
     ''' </summary>
-    Public Function IsValid(Fields As Form_Screen.Fields) As Boolean
+    Public Function IsValid(Fields As Fields) As Boolean
 
         If Fields.ClientIDFilterComboBox.ControlPermissions.CurrentPermissionType = PermissionType.EditingPermission Then
             If ClientID_CACHEITEM Is Nothing Then Return False

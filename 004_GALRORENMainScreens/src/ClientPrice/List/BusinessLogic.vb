@@ -43,7 +43,7 @@ Namespace ClientPrice.List
 			' checkbox filters are not.
 			With _cfg.Fields
 				'Custom Code
-				Dim local = App.MainForm.OpenDialog(GetType(Editor.Configuration), New Editor.SpawnParameters() With {.AssetModelID = .AssetModelIDFilterComboBox.SelectedValue, .AssetTypeID = .AssetTypeIDFilterComboBox.SelectedValue, .ClientID = .ClientIDFilterComboBox.SelectedValue, .HazardGroupID = .HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeID = .InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupID = .SmartMeterGroupIDFilterComboBox.SelectedValue})
+				Dim local = App.MainForm.OpenDialog(GetType(Editor.Configuration), New Editor.SpawnParameters() With {.AssetModelID = _cfg.Fields.AssetModelIDFilterComboBox.SelectedValue, .AssetTypeID = _cfg.Fields.AssetTypeIDFilterComboBox.SelectedValue, .ClientID = _cfg.Fields.ClientIDFilterComboBox.SelectedValue, .HazardGroupID = _cfg.Fields.HazardGroupIDFilterComboBox.SelectedValue, .InvoiceLineTypeID = _cfg.Fields.InvoiceLineTypeIDFilterComboBox.SelectedValue, .SmartMeterGroupID = _cfg.Fields.SmartMeterGroupIDFilterComboBox.SelectedValue})
 				' The screen reloads only when there are no unsaved grid edits, so a reload never
 				' discards them. It also needs the dialog to have changed something or to have hit
 				' row-version validation, which means the stored data may differ from what is
@@ -81,7 +81,7 @@ Namespace ClientPrice.List
 
 				' Only the client, invoice line type and asset type filters are passed to the item
 				' editor.
-				Dim local = App.MainForm.OpenDialog(GetType(ClientPriceItem.Editor.Configuration), New ClientPriceItem.Editor.SpawnParameters() With {.AssetTypeID = .AssetTypeIDFilterComboBox.SelectedValue, .ClientID = .ClientIDFilterComboBox.SelectedValue, .InvoiceLineTypeID = .InvoiceLineTypeIDFilterComboBox.SelectedValue})
+				Dim local = App.MainForm.OpenDialog(GetType(ClientPriceItem.Editor.Configuration), New ClientPriceItem.Editor.SpawnParameters() With {.AssetTypeID = _cfg.Fields.AssetTypeIDFilterComboBox.SelectedValue, .ClientID = _cfg.Fields.ClientIDFilterComboBox.SelectedValue, .InvoiceLineTypeID = _cfg.Fields.InvoiceLineTypeIDFilterComboBox.SelectedValue})
 				If Not _cfg.DataBinder.IsDirty AndAlso (local.Result <> System.Windows.Forms.DialogResult.Cancel OrElse local.HasRowVersionValidation) Then
 					_cfg.Refresh
 				End If
@@ -258,13 +258,13 @@ Namespace ClientPrice.List
         Public Sub Grid_ButtonClick(sender As Object, buttonName As String, ByVal row As GridRow)
             With _cfg.Fields
                 Select Case buttonName
-                    Case Fields.Grid_Columns.GRID_ADDCLIENTPRICEBUTTON.Name
+                    Case Fields.Grid_Columns.AddClientPriceButton.Name
                         'custom code
                         If row.Value(Fields.Grid_Columns.ClientPriceID) IsNot Nothing Then
 							Dim screen = App.MainForm.OpenDialog(GetType(Editor.Configuration), New Editor.SpawnParameters() With {.ClientPriceID = row.Value(Fields.Grid_Columns.ClientPriceID)})
 							If screen.Result <> System.Windows.Forms.DialogResult.Cancel OrElse screen.HasRowVersionValidation Then _cfg.Refresh
 						End If
-                    Case Fields.Grid_Columns.GRID_EDITCLIENTPRICEBUTTON.Name
+                    Case Fields.Grid_Columns.EditClientPriceButton.Name
                         'custom code	
                         If row.Value(Fields.Grid_Columns.ClientPriceID) IsNot Nothing Then
 							' Details opens as a separate screen rather than a dialog, so nothing
@@ -296,7 +296,7 @@ Namespace ClientPrice.List
 				' must be enabled, or readable while being neither a data action nor modal.
 				If (CBool(Fields.Grid_Columns.EditClientPriceButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled OrElse (Fields.Grid_Columns.EditClientPriceButton.ControlPermissions.CurrentPermissionType = PermissionType.Readable AndAlso Not Fields.Grid_Columns.EditClientPriceButton.IsDataAction AndAlso Not Fields.Grid_Columns.EditClientPriceButton.ControlPermissions.IsModal)) AndAlso CBool(row.Value(Fields.Grid_Columns.HasClientPrice))) Then
 
-					Grid_ButtonClick(sender, Fields.Grid_Columns.GRID_EDITCLIENTPRICEBUTTON.Name, row)
+					Grid_ButtonClick(sender, Fields.Grid_Columns.EditClientPriceButton.Name, row)
 				End If
 
 			End With
@@ -505,8 +505,8 @@ Namespace ClientPrice.List
 					' Smart meter group, hazard group and model are mutually exclusive: picking
 					' one clears the other two. Clearing them raises their own handlers, which
 					' then see Nothing and clear nothing back, so there is no loop.
-					If .SmartMeterGroupIDFilterComboBox.SelectedValue.IsNotNull Then .HazardGroupIDFilterComboBox.SelectedValue = Nothing
-					If .SmartMeterGroupIDFilterComboBox.SelectedValue.IsNotNull Then .AssetModelIDFilterComboBox.SelectedValue = Nothing
+					If .SmartMeterGroupIDFilterComboBox.SelectedValue.HasValue Then .HazardGroupIDFilterComboBox.SelectedValue = Nothing
+					If .SmartMeterGroupIDFilterComboBox.SelectedValue.HasValue Then .AssetModelIDFilterComboBox.SelectedValue = Nothing
 
 					Grid_DATA.CacheItem = Nothing
 						'Clear List Data when non-dotted field changes have been made, so the displayed records aren't based on the previous filters
@@ -543,8 +543,8 @@ Namespace ClientPrice.List
 
 					' Same exclusion as the smart meter group handler. Here a hazard group clears
 					' the other two.
-					If .HazardGroupIDFilterComboBox.SelectedValue.IsNotNull Then .SmartMeterGroupIDFilterComboBox.SelectedValue = Nothing
-					If .HazardGroupIDFilterComboBox.SelectedValue.IsNotNull Then .AssetModelIDFilterComboBox.SelectedValue = Nothing
+					If .HazardGroupIDFilterComboBox.SelectedValue.HasValue Then .SmartMeterGroupIDFilterComboBox.SelectedValue = Nothing
+					If .HazardGroupIDFilterComboBox.SelectedValue.HasValue Then .AssetModelIDFilterComboBox.SelectedValue = Nothing
 
 					Grid_DATA.CacheItem = Nothing
 						'Clear List Data when non-dotted field changes have been made, so the displayed records aren't based on the previous filters
@@ -581,8 +581,8 @@ Namespace ClientPrice.List
 
 					' Same exclusion as the smart meter group handler. Here a model clears the
 					' other two.
-					If .AssetModelIDFilterComboBox.SelectedValue.IsNotNull Then .SmartMeterGroupIDFilterComboBox.SelectedValue = Nothing
-					If .AssetModelIDFilterComboBox.SelectedValue.IsNotNull Then .HazardGroupIDFilterComboBox.SelectedValue = Nothing
+					If .AssetModelIDFilterComboBox.SelectedValue.HasValue Then .SmartMeterGroupIDFilterComboBox.SelectedValue = Nothing
+					If .AssetModelIDFilterComboBox.SelectedValue.HasValue Then .HazardGroupIDFilterComboBox.SelectedValue = Nothing
 
 					Grid_DATA.CacheItem = Nothing
 						'Clear List Data when non-dotted field changes have been made, so the displayed records aren't based on the previous filters
@@ -619,7 +619,7 @@ Namespace ClientPrice.List
 
 					' The two item checkboxes cannot both be checked, but both may be unchecked.
 					' The cleared box's handler sees False and changes nothing back.
-					If .HasClientPriceItemFilterCheckBox.IsChecked.IsTrue Then .HasNoClientPriceItemFilterCheckBox.IsChecked = False
+					If .HasClientPriceItemFilterCheckBox.IsChecked.ExactMatch(True) Then .HasNoClientPriceItemFilterCheckBox.IsChecked = False
 					Grid_DATA.CacheItem = Nothing
 						'Clear List Data when non-dotted field changes have been made, so the displayed records aren't based on the previous filters
                         If _cfg.IsInitialised Then
@@ -655,7 +655,7 @@ Namespace ClientPrice.List
 
 					' Mirror of the rule in the has-item handler: checking this box unchecks the
 					' other.
-					If .HasNoClientPriceItemFilterCheckBox.IsChecked.IsTrue Then .HasClientPriceItemFilterCheckBox.IsChecked = False
+					If .HasNoClientPriceItemFilterCheckBox.IsChecked.ExactMatch(True) Then .HasClientPriceItemFilterCheckBox.IsChecked = False
 					Grid_DATA.CacheItem = Nothing
 						'Clear List Data when non-dotted field changes have been made, so the displayed records aren't based on the previous filters
                         If _cfg.IsInitialised Then
@@ -708,7 +708,7 @@ Namespace ClientPrice.List
 		''' <param name="userInteractionType"><see cref="userInteractionType">UserInteractionType</see></param>
 		''' <param name="gridName"></param>
 		''' <remarks></remarks>
-		Public Sub Grid_RefreshControlPermissions(userInteractionType as UserInteractionType,
+		Public Sub Grid_RefreshControlPermissions(Optional userInteractionType as UserInteractionType = UserInteractionType.None,
 		                             Optional ByVal gridName As String = Nothing)
 
 			With _cfg.Fields

@@ -5,7 +5,7 @@ Module Grid_DATA
     Public Function IsValid() As Boolean
         If CacheItem Is Nothing Then Return False
 
-        If Not Common.Helpers.RENNONOR.DataLayer.ClientPrice_List.CacheExists(cacheItem.CacheItemID) Or cacheItem.ExpiryDateTime <= Date.Now Then
+        If Not RENNONOR.DataLayer.ClientPrice_List.CacheExists(cacheItem.CacheItemID) Or cacheItem.ExpiryDateTime <= Date.Now Then
             cacheItem = Nothing
             Return False
         End If

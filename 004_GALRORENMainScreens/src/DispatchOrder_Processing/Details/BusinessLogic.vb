@@ -67,11 +67,11 @@ Public Class BusinessLogic
             ' The dialog gets the typed cage filter text alongside the location, order and cage
             ' IDs held in the fields.
             App.MainForm.OpenDialog(GetType(SalesOrderLine_DispatchOrderProcessing.Editor.Configuration), New SalesOrderLine_DispatchOrderProcessing.Editor.SpawnParameters With {
-                                    .CurrentStockCageStockLocationName = CStr(.StockCageStockLocationNameFilterTextBox.Value),
-                                    .LocationID = .LocationID,
-                                    .LocationName = .LocationName,
-                                    .ScreenDispatchOrderID = .DispatchOrderID,
-                                    .ScreenStockCageStockLocationID = .StockCageStockLocationID
+                                    .CurrentStockCageStockLocationName = CStr(_cfg.Fields.StockCageStockLocationNameFilterTextBox.Value),
+                                    .LocationID = _cfg.Fields.LocationID,
+                                    .LocationName = _cfg.Fields.LocationName,
+                                    .ScreenDispatchOrderID = _cfg.Fields.DispatchOrderID,
+                                    .ScreenStockCageStockLocationID = _cfg.Fields.StockCageStockLocationID
                                                                     })
 
         End With
@@ -84,8 +84,8 @@ Public Class BusinessLogic
 
         With _cfg.Fields
             Dim result As ScreenResult = App.MainForm.OpenDialog(GetType(StockLocation_DispatchOrderProcessing.Editor.Configuration), New StockLocation_DispatchOrderProcessing.Editor.SpawnParameters With {
-                                                        .DispatchOrderID = .DispatchOrderID,
-                                                        .StockCageStockLocationID = .StockCageStockLocationID
+                                                        .DispatchOrderID = _cfg.Fields.DispatchOrderID,
+                                                        .StockCageStockLocationID = _cfg.Fields.StockCageStockLocationID
                                          })
 
             ' A cancelled dialog still triggers a refresh when it reports a row-version
@@ -221,9 +221,9 @@ Public Class BusinessLogic
                         ' Opens the cage screen on its asset tab with this row's layer
                         ' preselected.
                         App.MainForm.OpenScreen(GetType(StockLocation_StockCage.Details.Configuration), New StockLocation_StockCage.Details.SpawnParameters With {
-                                .Asset_StockLayerStockLocationID = CType(row(.Grid_Columns.StockLayerStockLocationID), Integer?),
+                                .Asset_StockLayerStockLocationID = CType(row(_cfg.Fields.Grid_Columns.StockLayerStockLocationID), Integer?),
                                 .IsAssetTab = True,
-                                .StockLocationID = CType(row(.Grid_Columns.StockCageStockLocationID), Integer?)
+                                .StockLocationID = CType(row(_cfg.Fields.Grid_Columns.StockCageStockLocationID), Integer?)
                             })
                     End If
 
@@ -240,17 +240,17 @@ Public Class BusinessLogic
                         ' False, and a row with both flags set opens both screens.
                         If CBool(row(.Movement_DispatchOrderProcessedGrid_Columns.IsToDispatchLayer)) Then
                             App.MainForm.OpenScreen(GetType(StockLocation_DispatchPallet.Details.Configuration), New StockLocation_DispatchPallet.Details.SpawnParameters With {
-                                .Asset_DispatchLayerStockLocationID = CType(row(.Movement_DispatchOrderProcessedGrid_Columns.ToStockLocationID), Integer?),
+                                .Asset_DispatchLayerStockLocationID = CType(row(_cfg.Fields.Movement_DispatchOrderProcessedGrid_Columns.ToStockLocationID), Integer?),
                                 .IsAssetTab = True,
-                                .StockLocationID = CType(row(.Movement_DispatchOrderProcessedGrid_Columns.ToParentStockLocationID), Integer?)
+                                .StockLocationID = CType(row(_cfg.Fields.Movement_DispatchOrderProcessedGrid_Columns.ToParentStockLocationID), Integer?)
                             })
                         End If
 
                         If CBool(row(.Movement_DispatchOrderProcessedGrid_Columns.IsToStockLayer)) Then
                             App.MainForm.OpenScreen(GetType(StockLocation_StockCage.Details.Configuration), New StockLocation_StockCage.Details.SpawnParameters With {
-                                .Asset_StockLayerStockLocationID = CType(row(.Movement_DispatchOrderProcessedGrid_Columns.ToStockLocationID), Integer?),
+                                .Asset_StockLayerStockLocationID = CType(row(_cfg.Fields.Movement_DispatchOrderProcessedGrid_Columns.ToStockLocationID), Integer?),
                                 .IsAssetTab = True,
-                                .StockLocationID = CType(row(.Movement_DispatchOrderProcessedGrid_Columns.ToParentStockLocationID), Integer?)
+                                .StockLocationID = CType(row(_cfg.Fields.Movement_DispatchOrderProcessedGrid_Columns.ToParentStockLocationID), Integer?)
                             })
                         End If
 

@@ -316,7 +316,7 @@ Namespace SalesOrder.Details
 				.DragDropHelper = New ListBoxDragDropHelper(.FileListBox)
 
 				.FileListBox.AllowDrop = True
-				.FileListBox.SelectionMode = SelectionMode.Advance
+				.FileListBox.SelectionMode = SelectionMode.MultiExtended
 				.FileListBox.ClearUnbound()
 			End With
 		End Sub

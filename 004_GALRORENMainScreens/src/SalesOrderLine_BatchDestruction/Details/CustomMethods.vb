@@ -32,7 +32,7 @@ Public Class CustomMethods
                  Else
                     ' Only the first row's type is checked here. An empty result, or a first row
                     ' that is neither a handling unit nor internal control, is rejected.
-                    If result.IsEmpty OrElse (result.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.StockLocation_SimpleList.Fields.STOCKLOCATIONTYPEID) <> StockLocationType.HANDLING_UNIT AndAlso result.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.StockLocation_SimpleList.Fields.STOCKLOCATIONTYPEID) <> StockLocationType.INTERNAL_CONTROL) Then
+                    If result.IsEmpty OrElse (result.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.StockLocation_SimpleList.Fields.STOCKLOCATIONTYPEID) <> GALROREN.Common.DAL.Constants.StockLocationType.HandlingUnit AndAlso result.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.StockLocation_SimpleList.Fields.STOCKLOCATIONTYPEID) <> GALROREN.Common.DAL.Constants.StockLocationType.StockCage) Then
                         MessageBoxHelper.ShowOK(String.Format("'{0}' is not a valid Handling Unit / Stock Cage Ref", .StockLocationNameFilterTextBox.Value), False)
                         .StockLocationNameFilterTextBox.Value = Nothing
                         .IsHandlingUnit = False

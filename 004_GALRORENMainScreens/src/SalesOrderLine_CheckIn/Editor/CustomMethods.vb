@@ -80,7 +80,7 @@ Public Class CustomMethods
                     ' A selected type other than gas regulator cancels the screen. The method
                     ' still returns success after triggering the cancel.
                     If .AssetTypeIDComboBox.SelectedValue IsNot Nothing AndAlso
-                        .AssetTypeIDComboBox.SelectedValue <> Global.GALROREN.Common.DAL.Constants.Enums.NewAssetType.GasRegulator Then
+                        .AssetTypeIDComboBox.SelectedValue <> Global.GALROREN.Common.DAL.Constants.Enums.AssetType.GasRegulator Then
 
                         ' if an invalid Asset Type has been selected, prevent check-in
                         Dim InvalidMessage = "Only Gas Regulators can be checked in while in Gas Regulator Check In mode"
@@ -92,7 +92,7 @@ Public Class CustomMethods
                         ' fixed gas regulator type and model.
                         If .AssetModelIDComboBox.SelectedValue Is Nothing Then
                             ' default to fixed Asset Type & Model values for Gas Regulators if none was selected
-                            .AssetTypeIDComboBox.SelectedValue = CInt(Global.GALROREN.Common.DAL.Constants.Enums.NewAssetType.GasRegulator)
+                            .AssetTypeIDComboBox.SelectedValue = CInt(Global.GALROREN.Common.DAL.Constants.Enums.AssetType.GasRegulator)
                             .AssetModelIDComboBox.SelectedValue = CInt(Global.GALROREN.Common.DAL.Constants.Enums.AssetModel.GasRegulator1Per)
                         End If
                     End If
@@ -152,7 +152,7 @@ Public Class CustomMethods
                 Return New CustomMethodCancel
             End If
 
-            Dim uploadResult = FileUploadHelper.UploadFile(cameraCaptureResult.FilePath, CInt(Global.GALROREN.Common.DAL.Constants.Enums.FileType.Photo),
+            Dim uploadResult = FileUploadHelper.UploadFile(cameraCaptureResult.FilePath, CInt(Global.GALROREN.Common.DAL.Constants.Enums.FileSubType.CheckInPhoto),
                                                                                    .ConsignmentClientID, "Manual Asset Check In Photo", Nothing, True, Nothing)
             If uploadResult.IsCriticalError Then
                 SetPhotoButtonRuntimePermission(isAccessDenied:=False)

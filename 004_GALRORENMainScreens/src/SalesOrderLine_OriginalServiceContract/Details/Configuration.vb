@@ -180,10 +180,14 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
             RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = True
 
             'initialise the cache
-            FILTER_PANEL_DATA.CacheItem = Nothing
+            FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM = Nothing
+            FILTER_PANEL_DATA.OriginalAssetTypeID_CACHEITEM = Nothing
+            FILTER_PANEL_DATA.OriginalAssetModelID_CACHEITEM = Nothing
+            FILTER_PANEL_DATA.OriginalManufacturerID_CACHEITEM = Nothing
+            FILTER_PANEL_DATA.OriginalManufactureYear_CACHEITEM = Nothing
             ' The caches are cleared while events are suppressed, so clearing them and the grid
             ' cannot set off cascading filter changes.
-            SCREENDATA.CacheItem = Nothing
+            SCREENDATA.OriginalServiceContractIDComboBox_CACHEITEM = Nothing
             Grid_DATA.CacheItem = Nothing
 
             'clear grid

@@ -367,7 +367,7 @@ Namespace SalesOrderLine_RepatAssetDecisionInProgress.Details
 
         ' When no row is left selected, the grid's dirty flag is dropped and the permissions are
         ' recomputed. The screen can then leave its modal state without a save or cancel.
-        If .Grid.Data.Filter(Fields.Grid_Columns.IsSelected.ColumnName, True).IsEmpty Then
+        If GALROREN.Common.Helpers.GeneralHelpers.IsEmpty(GALROREN.Common.Helpers.GeneralHelpers.Filter(.Grid.Data, Fields.Grid_Columns.IsSelected.ColumnName, True)) Then
           .Grid.IsDirty = False
           _cfg.BusinessLogic.Main_RefreshControlPermissions(UserInteractionType.None, .Grid.Name)
         End If

@@ -36,8 +36,8 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
           .NewOwnerClientIDComboBox.SelectedValue = Nothing
         End If
 
-        NewOwnerClientIDComboBox_CACHEITEM = APSV.DataLayer.Client_OwnerList.Get(UsedOnly:=False, WithOwnershipCheck:=True)
-        If Not NewOwnerClientIDComboBox_CACHEITEM.Success Then Throw New ScreenDataException(NewOwnerClientIDComboBox_CACHEITEM, useMessageBox:=False)
+        NewOwnerClientIDComboBox_CACHEITEM = APSV.DataLayer.Client_OwnerList.Get(IsActive:=False, IsNotUnknown:=True)
+        If Not NewOwnerClientIDComboBox_CACHEITEM.Success Then Throw New ScreenDataException(NewOwnerClientIDComboBox_CACHEITEM)
         .NewOwnerClientIDComboBox.Initialize(NewOwnerClientIDComboBox_CACHEITEM.Data,
                                              DAL.Silos.Client_OwnerList.Fields.CLIENTID,
                                              DAL.Silos.Client_OwnerList.Fields.CLIENTNAME)
@@ -69,7 +69,7 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
                                                                           OwnerClientID:=.OwnerClientIDFilterComboBox.SelectedValue,
                                                                           RepatAssetActionTextID:=.RepatAssetActionTextIDFilterComboBox.SelectedValue,
                                                                           SalesOrderID:=Nothing)
-          If Not Grid_DATA.CacheItem.Success Then Throw New ScreenDataException(Grid_DATA.CacheItem, useMessageBox:=False)
+          If Not Grid_DATA.CacheItem.Success Then Throw New ScreenDataException(Grid_DATA.CacheItem)
 
           .Grid.ControlPermissions.RuntimePermissionType = PermissionType.Editable
 
@@ -189,8 +189,8 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
           .RepatAssetActionTextIDFilterComboBox.SelectedValue = Nothing
         End If
 
-        OwnerClientID_CACHEITEM = APSV.DataLayer.Client_OwnerList.Get(UsedOnly:=False, WithOwnershipCheck:=True)
-        If Not OwnerClientID_CACHEITEM.Success Then Throw New ScreenDataException(OwnerClientID_CACHEITEM, useMessageBox:=False)
+        OwnerClientID_CACHEITEM = APSV.DataLayer.Client_OwnerList.Get(IsActive:=False, IsNotUnknown:=True)
+        If Not OwnerClientID_CACHEITEM.Success Then Throw New ScreenDataException(OwnerClientID_CACHEITEM)
         .OwnerClientIDFilterComboBox.Initialize(OwnerClientID_CACHEITEM.Data,
                                                         DAL.Silos.Client_OwnerList.Fields.CLIENTID,
                                                         DAL.Silos.Client_OwnerList.Fields.CLIENTNAME)
@@ -205,8 +205,8 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
 
         'Dependencies
         If .OwnerClientIDFilterComboBox.SelectedValue IsNot Nothing Then
-          AssetTypeID_CACHEITEM = APSV.DataLayer.AssetType_RepatAssetDecisionInProgress.Get(OwnerClientID:=.OwnerClientIDFilterComboBox.SelectedValue)
-          If Not AssetTypeID_CACHEITEM.Success Then Throw New ScreenDataException(AssetTypeID_CACHEITEM, useMessageBox:=False)
+          AssetTypeID_CACHEITEM = APSV.DataLayer.AssetType_RepatAssetDecisionInProgress.Get(ClientID:=.OwnerClientIDFilterComboBox.SelectedValue)
+          If Not AssetTypeID_CACHEITEM.Success Then Throw New ScreenDataException(AssetTypeID_CACHEITEM)
           .AssetTypeIDFilterComboBox.Initialize(AssetTypeID_CACHEITEM.Data,
                                                         DAL.Silos.AssetType_RepatAssetDecisionInProgress.Fields.ASSETTYPEID,
                                                         DAL.Silos.AssetType_RepatAssetDecisionInProgress.Fields.ASSETTYPEFULLNAME)
@@ -220,8 +220,8 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
 
         'Dependencies
         If .AssetTypeIDFilterComboBox.SelectedValue IsNot Nothing And .OwnerClientIDFilterComboBox.SelectedValue IsNot Nothing Then
-          AssetModelID_CACHEITEM = APSV.DataLayer.AssetModel_RepatAssetDecisionInProgress.Get(AssetTypeID:=.AssetTypeIDFilterComboBox.SelectedValue, OwnerClientID:=.OwnerClientIDFilterComboBox.SelectedValue)
-          If Not AssetModelID_CACHEITEM.Success Then Throw New ScreenDataException(AssetModelID_CACHEITEM, useMessageBox:=False)
+          AssetModelID_CACHEITEM = APSV.DataLayer.AssetModel_RepatAssetDecisionInProgress.Get(AssetTypeID:=.AssetTypeIDFilterComboBox.SelectedValue, ClientID:=.OwnerClientIDFilterComboBox.SelectedValue)
+          If Not AssetModelID_CACHEITEM.Success Then Throw New ScreenDataException(AssetModelID_CACHEITEM)
           .AssetModelIDFilterComboBox.Initialize(AssetModelID_CACHEITEM.Data,
                                                         DAL.Silos.AssetModel_RepatAssetDecisionInProgress.Fields.ASSETMODELID,
                                                         DAL.Silos.AssetModel_RepatAssetDecisionInProgress.Fields.ASSETMODELFULLNAME)
@@ -235,8 +235,8 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
         If .OwnerClientIDFilterComboBox.SelectedValue IsNot Nothing Then
           ' The owner is required. Type and model narrow the list only when they are selected, and
           ' may be Nothing.
-          RepatAssetActionTextID_CACHEITEM = APSV.DataLayer.SalesOrderLine_RepatAssetActionText.Get(OwnerClientID:=.OwnerClientIDFilterComboBox.SelectedValue, AssetModelID:=.AssetModelIDFilterComboBox.SelectedValue, AssetTypeID:=.AssetTypeIDFilterComboBox.SelectedValue)
-          If Not RepatAssetActionTextID_CACHEITEM.Success Then Throw New ScreenDataException(RepatAssetActionTextID_CACHEITEM, useMessageBox:=False)
+          RepatAssetActionTextID_CACHEITEM = APSV.DataLayer.SalesOrderLine_RepatAssetActionText.Get(ClientID:=.OwnerClientIDFilterComboBox.SelectedValue, FilterAssetModelID:=.AssetModelIDFilterComboBox.SelectedValue, FilterAssetTypeID:=.AssetTypeIDFilterComboBox.SelectedValue)
+          If Not RepatAssetActionTextID_CACHEITEM.Success Then Throw New ScreenDataException(RepatAssetActionTextID_CACHEITEM)
           .RepatAssetActionTextIDFilterComboBox.Initialize(RepatAssetActionTextID_CACHEITEM.Data,
                                                         DAL.Silos.SalesOrderLine_RepatAssetActionText.Fields.REPATASSETACTIONTEXTID,
                                                         DAL.Silos.SalesOrderLine_RepatAssetActionText.Fields.REPATASSETACTIONFULLTEXT)

@@ -446,7 +446,7 @@ Namespace ServiceContract.Details
 				.DragDropHelper = New ListBoxDragDropHelper(.FileListBox)
 				.FileListBox.AllowDrop = True
 				' MultiExtended lets the user select several dropped files at once.
-				.FileListBox.SelectionMode = RalnoRo.WinForms.Controls.ListBoxes.SelectionMode.MultiExtended
+				.FileListBox.SelectionMode = System.Windows.Forms.SelectionMode.MultiExtended
 				.FileListBox.ClearUnbound()
 			End With
 		End Sub

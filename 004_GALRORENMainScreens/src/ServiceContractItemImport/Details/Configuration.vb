@@ -84,9 +84,9 @@ Public Class Configuration
     Me.ScreenName = $"ServiceContractItemImport.Details"
     Me.ScreenTitle = $"Import Quarantine Assets"
 
-    If RalnoRo.WinForms.Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType(SECURITYGROUPS.ServiceContracts) = RalnoRo.WinForms.Security.PermissionType.AccessDenied Then
+    If RalnoRo.WinForms.Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType(GALROREN.Common.DAL.Constants.SecurityGroup.SERVICE_CONTRACTS) = RalnoRo.WinForms.Security.PermissionType.AccessDenied Then
       'if current user is denied we exit the sub
-      Me.AccessDenied($"User has Access Denied permission for {SECURITYGROUPS.ServiceContracts} Security Group", $"You do not have permission to access to this screen")
+      Me.AccessDenied($"User has Access Denied permission for {GALROREN.Common.DAL.Constants.SecurityGroup.SERVICE_CONTRACTS} Security Group", $"You do not have permission to access to this screen")
       ' On denial no screen objects are created and Fields stays Nothing, which is why SelectNext
       ' and SelectPrevious check it.
       Exit Sub
@@ -338,8 +338,7 @@ Public Structure State
   End Property
 
   Public Sub New(HasNoInvalidImport As Boolean, HasNoServiceContractItemImport As Boolean, HasNoValidImport As Boolean, HasNoValidImportOrInvalidImport As Boolean)
-    ' Zeroes every field first, so a field the constructor does not assign starts as False.
-    Me = Nothing
+    ' A Structure's fields are zeroed before its constructor runs, so a field the constructor does not assign starts as False.
     _HasNoInvalidImport = HasNoInvalidImport
     _HasNoServiceContractItemImport = HasNoServiceContractItemImport
     _HasNoValidImport = HasNoValidImport

@@ -90,6 +90,11 @@ Namespace StocktakeItem.Details
                 _HasVisibleFilterSpawnCallValue = value
             End Set
         End Property
+        ''' <summary>
+        ''' How far a spawn with a visible filter goes: FilterAndContent counts the filter as applied, so
+        ''' the content is loaded at once (read by Configuration.Initialise).
+        ''' </summary>
+        Public Property FilterLevel As FilterType = FilterType.FilterAndContent
         Public Property IsCurrentUser As Boolean?
             Get
                 Return _IsCurrentUser
@@ -135,5 +140,9 @@ Namespace StocktakeItem.Details
         End Property
 
     End Class
+
+    Public Enum FilterType
+        FilterAndContent
+    End Enum
 
 End Namespace

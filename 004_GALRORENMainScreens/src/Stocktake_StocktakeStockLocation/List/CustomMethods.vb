@@ -58,7 +58,7 @@ Namespace Stocktake_StocktakeStockLocation.List
         Friend Function RefreshStockLocation_StockCageMixedAssetButton_Click(sender As Object, e As EventArgs) As ICustomMethodResult
             With _cfg.Fields
                 If MessageBoxHelper.ShowYesNo("Are you sure you want to Refresh Data?") = DialogResult.Yes Then
-                    Dim Result As ProcResult = APSV.DataLayer.DBSchedule_Immediate.Execute(DBScheduleEnum.RefreshStockLocation_StockCageMixedAsset)
+                    Dim Result As ProcResult = APSV.DataLayer.DBSchedule_Immediate.Execute(GALROREN.Common.DAL.Constants.Enums.DBScheduleJobDef.ExecProcStockLocationStockCageMixedAsset)
                     If Not Result.Success Then
                         Return New CustomMethodError(Result)
                     End If

@@ -128,6 +128,7 @@ Friend Module FILTER_PANEL_DATA
     Public Property LocationID As Integer?
     Public Property StockLocationStockLocationID As Integer?
     Public Property StocktakeID As Integer?
+    Public Property StocktakeState As Integer?
     Public Property FilterConsignmentClientID As Integer?
     Public Property FilterDispatchOrderID As Integer?
     Public Property FilterServiceContractID As Integer?
