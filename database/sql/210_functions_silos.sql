@@ -2110,24 +2110,6 @@ $$;
 -- ClientAsset
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientAsset
-CREATE TYPE dbo."usp_getclientasset_row" AS ("addedtext" text, "assetmodelname" text, "assetserialno" text, "assettypename" text, "clientassetid" integer, "clientname" text, "lastupdatedtext" text, "manufacturername" text, "assettypeid" integer, "clientid" integer);
-CREATE FUNCTION dbo."usp_getclientasset"()
-RETURNS SETOF dbo."usp_getclientasset_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedtext",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientassetid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."lastupdatedtext",
-           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
-           t."assettypeid",
-           t."clientid"
-    FROM dbo."clientasset" t
-    ORDER BY t."clientassetid"
-$$;
-
 -- Silos/ClientAsset_SummaryList
 CREATE TYPE dbo."usp_getclientasset_summarylist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientassetcount" integer, "clientid" integer, "clientname" text, "manufacturerid" integer, "manufacturername" text);
 CREATE FUNCTION dbo."usp_getclientasset_summarylist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)

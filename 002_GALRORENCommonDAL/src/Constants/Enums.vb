@@ -128,6 +128,11 @@ Namespace Constants
             ForeignAssetConfirmed = 10
             AddedAtCheckInExForeignAsset = 11
             TransferredTo = 12
+            ' Called by SalesOrderLine_CheckIn; dbo.assetmatchtype has no rows for these, so no id above is reused.
+            Unknown = 13
+            ExternalModuleMatch = 14
+            ExternalSIMMatch = 15
+            ExternalServiceItemMatch = 16
         End Enum
 
         ''' <summary>
@@ -160,6 +165,8 @@ Namespace Constants
             IHD = 5
             AMR = 7
             WaterMeter = 8
+            ' Called by StockLocation_StockCage (one layer by default); dbo.assettype has no row for it, so no id above is reused.
+            Chipboard = 9
         End Enum
 
         ''' <summary>

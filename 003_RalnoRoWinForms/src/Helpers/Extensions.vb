@@ -3,7 +3,7 @@ Imports Telerik.WinControls
 Imports Telerik.WinControls.UI.Docking
 
 Namespace Helpers
-Module Extensions
+Public Module Extensions
 
   ''' <summary>
   ''' For WM_SETREDRAW, wParam 0 stops repainting and 1 resumes it.

@@ -24,6 +24,8 @@ Namespace Controls.Grids
         Public Event RowDoubleClick(ByVal sender As Object, ByVal row As GridRow)
         Public Event CellValueChanged(ByVal sender As Object, ByVal column As GridColumn, ByVal row As GridRow)
         Public Event CellEditorInitialised(ByVal sender As Object, ByVal column As GridColumn, ByVal row As GridRow)
+        ' A double click on a child (hierarchy) row; this grid shows no child rows, so it is not raised.
+        Public Event ChildRowDoubleClick(ByVal sender As Object, ByVal row As GridRow)
 
         Public Sub New(name As String, columnsType As Type, Optional keyColumnName As String = Nothing, Optional designPermissionType As PermissionType? = Nothing,
                        Optional isInsertable As Boolean = False, Optional isDeletable As Boolean = False, Optional isSortable As Boolean = True,
@@ -188,6 +190,39 @@ Namespace Controls.Grids
             row.Delete()
             IsDirty = True
             RaiseEvent GridChanged(Me, current)
+        End Sub
+
+        ''' <summary>
+        ''' Moves the current row one place up: it swaps its SORTORDER value with the row above and
+        ''' marks both rows changed, so the save sends the new order.
+        ''' </summary>
+        Public Sub SortUp()
+            MoveCurrentRow(-1)
+        End Sub
+
+        ''' <summary>Moves the current row one place down, as SortUp does upwards.</summary>
+        Public Sub SortDown()
+            MoveCurrentRow(1)
+        End Sub
+
+        Private Sub MoveCurrentRow(offset As Integer)
+            Const sortOrderColumn As String = "SORTORDER"
+            Dim index = TelerikGrid.CurrentRowIndex
+            Dim row = TelerikGrid.GetDataRow(index)
+            Dim other = TelerikGrid.GetDataRow(index + offset)
+            If row Is Nothing OrElse other Is Nothing OrElse Not row.Table.Columns.Contains(sortOrderColumn) Then Exit Sub
+            Dim sortOrder = row(sortOrderColumn)
+            row(sortOrderColumn) = other(sortOrderColumn)
+            other(sortOrderColumn) = sortOrder
+            For Each changedRow In {row, other}
+                If changedRow.Table.Columns.Contains("COLUMN_HASCHANGED") Then changedRow("COLUMN_HASCHANGED") = True
+            Next
+            IsDirty = True
+            ' The rows are shown in SORTORDER order, so the moved row takes its new place; the cursor follows it.
+            row.Table.DefaultView.Sort = sortOrderColumn
+            For i = 0 To TelerikGrid.RowCount - 1
+                If TelerikGrid.GetDataRow(i) Is row Then TelerikGrid.CurrentRowIndex = i
+            Next
         End Sub
 
         Public Sub RepaintCurrentRow()

@@ -24,18 +24,18 @@ Namespace Controls.ListBoxes
         ''' <summary>Set by a drag handler to drop the next drop event.</summary>
         Public Property IsCancelDragEvent As Boolean
 
-        ''' <summary>The texts of the items.</summary>
-        Public ReadOnly Property Items As IEnumerable(Of String)
+        ''' <summary>The file items (FileRefID or Nothing, full path, sub type), kept in each list item's DataBoundItem.</summary>
+        Public ReadOnly Property Items As IEnumerable(Of ListBoxItem)
             Get
-                Return TelerikListControl.Items.Select(Function(i) i.Text)
+                Return TelerikListControl.Items.Select(Function(i) CType(i.DataBoundItem, ListBoxItem))
             End Get
         End Property
 
-        Public Property SelectionMode As SelectionMode
+        Public Property SelectionMode As System.Windows.Forms.SelectionMode
             Get
                 Return TelerikListControl.SelectionMode
             End Get
-            Set(value As SelectionMode)
+            Set(value As System.Windows.Forms.SelectionMode)
                 TelerikListControl.SelectionMode = value
             End Set
         End Property
@@ -51,7 +51,7 @@ Namespace Controls.ListBoxes
         End Property
 
         Public Sub AddItem(text As String)
-            TelerikListControl.Items.Add(New RadListDataItem(text, TelerikListControl.Items.Count))
+            TelerikListControl.Items.Add(New RadListDataItem(text, TelerikListControl.Items.Count) With {.DataBoundItem = New ListBoxItem(Nothing, text, 0)})
         End Sub
 
         ''' <summary>Removes every item.</summary>

@@ -114,7 +114,7 @@ Namespace Controls.ListBoxes
                                 mail.SaveAs(destination)
                                 ' The item value is the count before adding, which is the new
                                 ' item's index.
-                                _listBox.TelerikListControl.Items.Add(New RadListDataItem(destination, _listBox.TelerikListControl.Items.Count))
+                                _listBox.TelerikListControl.Items.Add(New RadListDataItem(destination, _listBox.TelerikListControl.Items.Count) With {.DataBoundItem = New ListBoxItem(Nothing, destination, 0)})
                             End If
                         Next
                     Catch ex As Exception
@@ -130,7 +130,7 @@ Namespace Controls.ListBoxes
                     ' skipped.
                     For Each filePath In CType(data, String())
                         If (_isUnique And Not _listBox.TelerikListControl.Items.Contains(filePath)) Or (Not _isUnique) Then
-                            _listBox.TelerikListControl.Items.Add(New RadListDataItem(filePath, _listBox.TelerikListControl.Items.Count))
+                            _listBox.TelerikListControl.Items.Add(New RadListDataItem(filePath, _listBox.TelerikListControl.Items.Count) With {.DataBoundItem = New ListBoxItem(Nothing, filePath, 0)})
                         End If
                     Next
                 End If

@@ -107,7 +107,7 @@ Namespace ClientInvoice_StatementApproved.Editor
                 End If
 
                 '------------ capture a reference for the file that is to be uploaded
-                Dim procResult = DataLayer.FileRef.Save(fileInfo.Checksum, IO.Path.GetExtension(fileInformation.Item2), IO.Path.GetFileNameWithoutExtension(fileInformation.Item2), , fields.FileSubTypeID, , fileInfo.FileSizeMB, fields.ClientID)
+                Dim procResult = DataLayer.FileRef.Save(fileInfo.Checksum, IO.Path.GetExtension(fileInformation.Item2), IO.Path.GetFileNameWithoutExtension(fileInformation.Item2), Nothing, fields.FileSubTypeID, Nothing, fileInfo.FileSizeMB, fields.ClientID)
                 If Not procResult.Success Then
                     MainForm.LogScreenProcResultError(procResult)
                     UpdateErrorList.Add($"An error occurred while saving the File Ref record for '{IO.Path.GetFileName(fileInformation.Item2)}':{vbNewLine}{procResult.ErrorMessage}")
@@ -118,7 +118,7 @@ Namespace ClientInvoice_StatementApproved.Editor
                 '------------ upload the file to blob storage and save the file to the server
                 Dim fileSubType = CType(fields.FileSubTypeID.Value, GALROREN.Common.DAL.Constants.Enums.FileSubType)
                 ' Only a critical error skips the file; its FileRef row stays saved.
-                If New BlobStorageHelper(Config.AzureContainer.InvoicingDocuments).UploadFile(fileRefID.ToString(), fileInformation.Item2, , New List(Of BlobStorageHelper.MetadataItem) From {New BlobStorageHelper.MetadataItem("FileSubType", fileSubType.ToString)}).IsCriticalError Then
+                If New BlobStorageHelper(containerName:=Config.AzureContainer.InvoicingDocuments).UploadFile(fileRefID.ToString(), fileInformation.Item2, , New List(Of BlobStorageHelper.MetadataItem) From {New BlobStorageHelper.MetadataItem("FileSubType", fileSubType.ToString)}).IsCriticalError Then
                     UpdateErrorList.Add($"An error occurred while uploading '{IO.Path.GetFileName(fileInformation.Item2)}', please try again.")
                     Continue For
                 End If

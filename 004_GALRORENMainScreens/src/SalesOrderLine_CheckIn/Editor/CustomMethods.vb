@@ -93,7 +93,7 @@ Public Class CustomMethods
                         If .AssetModelIDComboBox.SelectedValue Is Nothing Then
                             ' default to fixed Asset Type & Model values for Gas Regulators if none was selected
                             .AssetTypeIDComboBox.SelectedValue = CInt(Global.GALROREN.Common.DAL.Constants.Enums.AssetType.GasRegulator)
-                            .AssetModelIDComboBox.SelectedValue = CInt(Global.GALROREN.Common.DAL.Constants.Enums.AssetModel.GasRegulator1Per)
+                            .AssetModelIDComboBox.SelectedValue = CInt(Global.GALROREN.Common.DAL.Constants.Enums.AssetModel.DomesticRegulator)
                         End If
                     End If
                 End If

@@ -153,6 +153,18 @@ Namespace SalesOrderLine_RepatAssetDecisionInProgress.Details
 			' This uses _cfg, which was set at the start of the constructor.
 			Tabs.UseCustomKeyHandlers(_cfg)
 		End Sub
+
+		''' <summary>
+		''' Enables or disables the buttons that save or cancel the grid's edits (Save and Cancel); the
+		''' next permission refresh sets them again from the screen's state.
+		''' </summary>
+		Friend Sub Grid_Save_ToolButtons(isEnabled As Boolean)
+			Dim permissionType = If(isEnabled, RalnoRo.WinForms.Security.PermissionType.Enabled, RalnoRo.WinForms.Security.PermissionType.Disabled)
+			For Each button In {MainSaveButton, MainCancelButton}
+				button.ControlPermissions.ModalPermissionType = permissionType
+				button.ControlPermissions.ApplyPermissionType()
+			Next
+		End Sub
 		Public Property HeaderPanelTitleLabel As Label = New RalnoRo.WinForms.Controls.Labels.Label() With
 		{
 		  .Font = RalnoRo.WinForms.Helpers.StyleHelper.GetFont(14, False, False),

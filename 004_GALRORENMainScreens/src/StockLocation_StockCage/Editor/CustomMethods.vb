@@ -19,7 +19,7 @@ Class CustomMethods
         With _cfg.Fields
             ' Chipboard defaults to one layer; any other asset type clears the layer count so it
             ' has to be entered.
-            .LayerCountTextBox.Value = If(.AssetTypeIDComboBox.SelectedValue = AssetTypes.Chipboard, CObj(1), Nothing)
+            .LayerCountTextBox.Value = If(.AssetTypeIDComboBox.SelectedValue = Global.GALROREN.Common.DAL.Constants.Enums.AssetType.Chipboard, CObj(1), Nothing)
         End With
         Return New CustomMethodSuccess
     End Function
