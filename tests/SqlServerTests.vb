@@ -30,7 +30,7 @@ Public Class SqlServerStandInFixture
     File.WriteAllText(Path.Combine(_dir, "pw"), SuperPassword)
     If _asRoot Then Run("chown", $"-R postgres ""{_dir}""")
     Dim data = Path.Combine(_dir, "data")
-    RunPg(Path.Combine(binDir, "initdb"), $"-D ""{data}"" -U postgres -A scram-sha-256 --pwfile=""{Path.Combine(_dir, "pw")}"" -E UTF8")
+    RunPg(Path.Combine(binDir, "initdb"), $"-D ""{data}"" -U postgres -A scram-sha-256 --pwfile=""{Path.Combine(_dir, "pw")}"" -E UTF8 --locale=C.UTF-8")
     Dim pgPort = FreePort()
     RunPg(_pgCtl, $"-D ""{data}"" -w -t 60 -l ""{Path.Combine(_dir, "log")}"" -o ""-p {pgPort} -k {_dir} -c listen_addresses=127.0.0.1"" start")
 

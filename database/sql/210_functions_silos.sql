@@ -2058,21 +2058,6 @@ RETURNS SETOF dbo."usp_getclient_ownerinclindustrylist_row" LANGUAGE sql STABLE 
     ORDER BY t."clientid"
 $$;
 
--- Silos/Client_OwnerList
-CREATE TYPE dbo."usp_getclient_ownerlist_row" AS ("clientid" integer, "clientname" text, "isactive" boolean, "isunknown" boolean, "isnotunknown" boolean, "excludeclientid" integer);
-CREATE FUNCTION dbo."usp_getclient_ownerlist"("isactive" boolean DEFAULT NULL, "isnotunknown" boolean DEFAULT NULL, "excludeclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclient_ownerlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientname",
-           t."isactive",
-           t."isunknown",
-           t."isnotunknown",
-           t."excludeclientid"
-    FROM dbo."client" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-    ORDER BY t."clientid"
-$$;
-
 -- Silos/Client_Simple
 CREATE TYPE dbo."usp_getclient_simple_row" AS ("clientid" integer, "clientname" text);
 CREATE FUNCTION dbo."usp_getclient_simple"("clientid" integer DEFAULT NULL)
@@ -6561,19 +6546,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- InvoiceType
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/InvoiceType
-CREATE TYPE dbo."usp_getinvoicetype_row" AS ("invoicetypeid" integer, "invoicetypename" text, "iscredit" boolean, "isdebitorcredit" boolean, "isnotdebitorcredit" boolean);
-CREATE FUNCTION dbo."usp_getinvoicetype"("isdebitorcredit" boolean DEFAULT NULL, "isnotdebitorcredit" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getinvoicetype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."invoicetypeid",
-           t."invoicetypename",
-           t."iscredit",
-           t."isdebitorcredit",
-           t."isnotdebitorcredit"
-    FROM dbo."invoicetype" t
-    ORDER BY t."invoicetypeid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- LoadType

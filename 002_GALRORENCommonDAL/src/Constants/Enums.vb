@@ -1091,6 +1091,8 @@ Namespace Constants
             FURNITURE_STORAGE = 30
             Archive = 31
             Lite = 32
+            ''' <summary>A client's own (custom) instance; DispatchOrderStockLocation_StockCageFull.List makes a filter read-only on it.</summary>
+            Custom = 33
         End Enum
 
         ''' <summary>

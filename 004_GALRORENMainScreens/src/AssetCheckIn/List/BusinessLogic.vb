@@ -104,7 +104,7 @@ Public Class BusinessLogic
         If e.KeyCode = Keys.F4 Then
           ' A zero-width filter column means the panel is collapsed, so the expand button is
           ' highlighted. Otherwise the collapse button is. Neither button is clicked.
-          If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+          If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
             _cfg.Fields.FilterPanelExpandButton.Highlight()
           Else
             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -192,7 +192,7 @@ Public Class BusinessLogic
                        AndAlso CBool(row.Value(Fields.Grid_Columns.IsNotSuccess))
           ) Then
 
-        Grid_ButtonClick(sender, Fields.Grid_Buttons.EditAssetCheckInButton.ControlName, row)
+        Grid_ButtonClick(sender, Fields.Grid_Columns.EditAssetCheckInButton.Name, row)
       End If
     End With
 
@@ -249,7 +249,7 @@ Public Class BusinessLogic
     App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
     ' Focus goes to the first control of the content panel. This assumes that panel is a
     ' TableLayoutPanel with at least one control.
-    _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
+    _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), True)
   End Sub
 
   Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)

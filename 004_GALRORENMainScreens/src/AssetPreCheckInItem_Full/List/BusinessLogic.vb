@@ -206,7 +206,7 @@ Namespace AssetPreCheckInItem_Full.List
 					' The guard tests the AssetPreCheckInItemID column, while the details screen
 					' is given the row's AssetID column.
 					If row(.Grid_Columns.AssetPreCheckInItemID) Is Nothing = False Then
-						App.MainForm.OpenScreen(GetType(Asset.Details.Configuration), New Asset.Details.SpawnParameters() With {.AssetID = row(.Grid_Columns.AssetID)})
+						App.MainForm.OpenScreen(GetType(Asset.Details.Configuration), New Asset.Details.SpawnParameters() With {.AssetID = row(_cfg.Fields.Grid_Columns.AssetID)})
 					End If
 
 				End Select

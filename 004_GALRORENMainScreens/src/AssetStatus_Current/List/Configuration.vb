@@ -119,7 +119,7 @@ Public Class Configuration
             ' BusinessLogic handlers to Fields controls.
             If _controller Is Nothing Then _controller = New Controller(Me)
             If _view Is Nothing Then _view = New View(Me)
-            Fields.Tabs.SelectDefaultTab(isForward:=True)
+            Fields.Tabs.SelectDefaultTab(True)
             _view.Initialise()
         Catch e As ScreenDataException
             SetAbortAndClose(e)
@@ -195,7 +195,7 @@ Public Class Configuration
             ' the filter button state.
             If Not _dataBinder.Filters_IsValid() Then
                 Me.IsContentShowing = False
-                Me.Fields.Tabs.SelectDefaultTab(isForward:=False)
+                Me.Fields.Tabs.SelectDefaultTab(False)
             Else
                 ' On the first refresh, a spawn call with a visible filter value counts as a
                 ' filter click, so results show without the user pressing Filter.
@@ -225,9 +225,9 @@ Public Class Configuration
             ' The filter panel collapses only when results are showing and the user setting allows
             ' it. In every other case it is expanded.
             If Me.IsContentShowing AndAlso Settings.WFSV.IsAutoCollapseFilterPanel Then
-                App.MainForm.CollapseFilterPanel(isVisible:=Me.IsContentShowing)
+                App.MainForm.CollapseFilterPanel(Me.IsContentShowing)
             Else
-                App.MainForm.ExpandFilterPanel(isVisible:=Me.IsContentShowing)
+                App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
             End If
 
             Me.Fields.Tabs.ResumeDrawing()

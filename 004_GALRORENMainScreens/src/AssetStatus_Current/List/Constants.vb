@@ -12,6 +12,8 @@ Module Constants
 
     Public Const EXPORTREPORTBUTTON As String = "EXPORTREPORTBUTTON"
     Public Const GRID_VIEWASSETBUTTON As String = "GRID_VIEWASSETBUTTON"
+    ''' <summary>Joins the validation messages shown together (BusinessLogic).</summary>
+    Public Const NEW_LINE As String = vbCrLf
 
 End Module
 

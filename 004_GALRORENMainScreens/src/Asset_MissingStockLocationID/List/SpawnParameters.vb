@@ -6,8 +6,8 @@ Namespace Asset_MissingStockLocationID.List
     Public Class SpawnParameters
         Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
 
-        Property [HasSpawnCallValue] As Boolean = False
-        Property [HasVisibleFilterSpawnCallValue] As Boolean = False
+        Property [HasSpawnCallValue] As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
+        Property [HasVisibleFilterSpawnCallValue] As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
     End Class
 

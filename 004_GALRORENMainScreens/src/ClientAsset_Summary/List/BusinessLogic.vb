@@ -110,7 +110,7 @@ Namespace ClientAsset_Summary.List
 				ElseIf e.KeyCode = Keys.F4 Then
 					' A filter column width of 0 means the pane is collapsed, so F4 highlights
 					' whichever button would toggle it.
-					If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+					If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
 						_cfg.Fields.FilterPanelExpandButton.Highlight()
 					Else
 						_cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -195,7 +195,7 @@ Namespace ClientAsset_Summary.List
 			App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 			' Focus moves to the first control of the content panel so it does not stay in the
 			' collapsed filter pane. This expects the content panel to have at least one control.
-			_cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
+			_cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
 		End Sub
 
 		Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -299,7 +299,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(ClientIDFilterComboBox, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim clientLabel As New Label
-			DirectCast(clientLabel, BaseControl).IsFilterLabel = True
+			DirectCast(clientLabel, Label).IsFilterLabel = True
 			clientLabel.ForeColor = Color.White
 			clientLabel.Caption = "Client: *"
 			ClientIDFilterComboBox_Label = clientLabel
@@ -312,7 +312,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(DBSearchTextFilterTextBox, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim searchLabel As New Label
-			DirectCast(searchLabel, BaseControl).IsFilterLabel = True
+			DirectCast(searchLabel, Label).IsFilterLabel = True
 			searchLabel.ForeColor = Color.White
 			searchLabel.Caption = "Search:"
 			DBSearchTextFilterTextBox_Label = searchLabel
@@ -333,7 +333,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(UsedFromDateFilterDatePicker, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim usedFromLabel As New Label
-			DirectCast(usedFromLabel, BaseControl).IsFilterLabel = True
+			DirectCast(usedFromLabel, Label).IsFilterLabel = True
 			usedFromLabel.ForeColor = Color.White
 			usedFromLabel.Caption = "Used From Date:"
 			UsedFromDateFilterDatePicker_Label = usedFromLabel
@@ -351,7 +351,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(UsedToDateFilterDatePicker, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim usedToLabel As New Label
-			DirectCast(usedToLabel, BaseControl).IsFilterLabel = True
+			DirectCast(usedToLabel, Label).IsFilterLabel = True
 			usedToLabel.ForeColor = Color.White
 			usedToLabel.Caption = "Used To Date:"
 			UsedToDateFilterDatePicker_Label = usedToLabel
@@ -364,7 +364,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(IsUsedFilterCheckBox, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim isUsedLabel As New Label
-			DirectCast(isUsedLabel, BaseControl).IsFilterLabel = True
+			DirectCast(isUsedLabel, Label).IsFilterLabel = True
 			isUsedLabel.ForeColor = Color.White
 			isUsedLabel.Caption = "Used Only?:"
 			IsUsedFilterCheckBox_Label = isUsedLabel
@@ -377,7 +377,7 @@ Namespace ClientSIMIMEINo.Details
 			DirectCast(IsUnusedFilterCheckBox, BaseControl).ControlPermissions.DesignPermissionType = PermissionType.Edit
 
 			Dim isUnusedLabel As New Label
-			DirectCast(isUnusedLabel, BaseControl).IsFilterLabel = True
+			DirectCast(isUnusedLabel, Label).IsFilterLabel = True
 			isUnusedLabel.ForeColor = Color.White
 			isUnusedLabel.Caption = "Unused Only?:"
 			IsUnusedFilterCheckBox_Label = isUnusedLabel
@@ -433,7 +433,7 @@ Namespace ClientSIMIMEINo.Details
 			' assigned, which is why every column is built above before this call. IDField uses
 			' the same CLIENTSIMIMEIID constant as the hidden ClientSIMIMEIID column, so renaming
 			' that constant moves both together.
-			Grid = New Grid(Name:="Grid", ColumnType:=GetType(Grid_Columns), IDField:=GALROREN.Common.DAL.Silos.ClientSIMIMEI.Fields.CLIENTSIMIMEIID, ControlPermissionType:=PermissionType.Edit, UpdateActivityLogOnEdit:=False, UpdateActivityLogOnDelete:=False, ShowPager:=True, AutoFit:=False, AlternateRowColor:=False, SecurityGroup:="Client SIM IMEI Numbers")
+			Grid = New Grid(name:="Grid", columnsType:=GetType(Grid_Columns), keyColumnName:=GALROREN.Common.DAL.Silos.ClientSIMIMEI.Fields.CLIENTSIMIMEIID, designPermissionType:=PermissionType.Edit, securityGroup:="Client SIM IMEI Numbers")
 
 #End Region
 

@@ -94,7 +94,7 @@ CType(.StockCageStockLocationNameFilterTextBox.Value, String)
 
             Case Keys.F4
               'Filter Panel Show/Hide
-              If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+              If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                 _cfg.Fields.FilterPanelExpandButton.Highlight()
               Else
                 _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -243,7 +243,7 @@ CType(.StockCageStockLocationNameFilterTextBox.Value, String)
       App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
       ' This expects the content panel to contain at least one control, because focus moves to its
       ' first control.
-      _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing).Controls(0), Control), True)
+      _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), Control), True)
 
     End Sub
 

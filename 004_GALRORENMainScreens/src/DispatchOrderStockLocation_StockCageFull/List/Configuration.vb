@@ -29,7 +29,7 @@ Public Class Configuration
     Friend ReadOnly Property Screen
 
         Get
-            Return ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL)
+            Return ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
         End Get
 
     End Property
@@ -262,7 +262,7 @@ Public Class Configuration
 
             End Select
 
-            ScreenWindow.ScreenPanel.FindPanelById(View.FILTER_PANEL).ResetScrollbars()
+            ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
             _businessLogic.RefreshState()
 
             SelectInitialControl()
@@ -398,7 +398,7 @@ Public Class Configuration
 
         ' Starting from the collapse button puts focus on the first filter control rather than on
         ' the button.
-        ScreenWindow.ScreenPanel.FindPanelById(View.EXPANDED_FILTER_PANEL).
+        ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).
                                  SelectNextControl(Fields.FilterPanelCollapseButton, True, True, True, True)
 
     End Sub
@@ -415,7 +415,7 @@ Public Class Configuration
 
         With Fields
 
-            Dim pnl As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(View.CONTENT_PANEL)
+            Dim pnl As LayoutPanel = App.MainForm.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.CONTENT_PANEL)
 
             If pnl IsNot Nothing Then
 

@@ -146,7 +146,7 @@ Namespace DispatchOrderStockLocation_StockCageFull.List
             HandlingUnitStockLocationNameFilterTextBox.ControlPermissions.DesignPermissionType = PermissionType.Visible
             ' For the Custom app instance, the handling unit filter is made read-only through
             ' AppInstancePermissionType. Its Visible design permission still applies.
-            If APSV.AppInstance = Constants.Enums.DBAppInstance.Custom Then HandlingUnitStockLocationNameFilterTextBox.ControlPermissions.AppInstancePermissionType = PermissionType.ReadOnly
+            If APSV.AppInstance = GALROREN.Common.DAL.Constants.Enums.DBAppInstance.Custom Then HandlingUnitStockLocationNameFilterTextBox.ControlPermissions.AppInstancePermissionType = PermissionType.ReadOnly
             HandlingUnitStockLocationNameFilterTextBox_Label = New Label() With {.IsFilterLabel = True, .ForeColor = Color.White, .Caption = "Handling Unit:"}
             HandlingUnitStockLocationNameFilterTextBox_Label.ControlPermissions.DesignPermissionType = PermissionType.Visible
 

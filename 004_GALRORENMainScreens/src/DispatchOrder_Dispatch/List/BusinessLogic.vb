@@ -76,7 +76,7 @@ Namespace DispatchOrder_Dispatch.List
           If e.KeyCode = System.Windows.Forms.Keys.F4 Then
             ' A width of 0 means the filter panel is collapsed, so F4 highlights whichever button
             ' would toggle it.
-            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
               _cfg.Fields.FilterPanelExpandButton.Highlight()
             Else
               _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -213,7 +213,7 @@ Namespace DispatchOrder_Dispatch.List
     Public Sub CollapseFilterButton_Click(sender As Object, e As EventArgs)
       App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
       ' After collapsing the panel, focus moves to the first control of the content panel.
-      _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), System.Windows.Forms.TableLayoutPanel).Controls(0), True)
+      _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), System.Windows.Forms.TableLayoutPanel).Controls(0), True)
     End Sub
 
     Public Sub ExpandFilterButton_Click(sender As Object, e As EventArgs)

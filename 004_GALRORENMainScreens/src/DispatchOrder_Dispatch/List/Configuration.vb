@@ -175,7 +175,7 @@ Public Class Configuration
             Fields.Tabs.SuspendDrawing()
 
             ' If Not Initialised or Data Is Dirty
-            If Not IsInitialised OrElse _dataBinder.IsDirty OrElse Not IsValid(Fields) Then
+            If Not IsInitialised OrElse _dataBinder.IsDirty OrElse Not FILTER_PANEL_DATA.IsValid(Fields) Then
 
                 ' Get Filter Panel defaults
                 _dataBinder.RefreshMainFilters()

@@ -243,7 +243,7 @@ Public Class BusinessLogic
 
     Private _oldMainDataIsDirtyValue As Boolean 'we keep track of the old "changed" / dirty value
 
-    Public Sub Main_RefreshControlPermissions(ByVal userInteractionType As Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
+    Public Sub Main_RefreshControlPermissions(ByVal userInteractionType As RalnoRo.WinForms.Constants.UserInteractionType, Optional ByVal gridName As String = Nothing)
         Dim f As Fields = _cfg.Fields
         Dim mainDataIsDirty As Boolean = _cfg.DataBinder.IsDirty
         Dim mainDataIsValid As Boolean = True

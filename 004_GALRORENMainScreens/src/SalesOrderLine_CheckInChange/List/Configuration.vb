@@ -187,7 +187,7 @@ Namespace SalesOrderLine_CheckInChange.List
         ' Grid data loads only when the Grid tab is selected and content is showing.
         Select Case Me.Fields.Tabs.SelectedTab
           Case "Grid"
-            If IsContentShowing Then _businessLogic.RefreshGrids_GridTab()
+            If IsContentShowing Then _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
             If (IsAbortAndClose) Then Return
         End Select
 

@@ -165,35 +165,35 @@ Namespace SalesOrderLine_CheckInPhoto.Editor
                         ' Each field below calls Asset.Get again, so one asset change makes one
                         ' data-layer call per field. With no AssetID, IDs become Nothing and
                         ' IsGasRegulator becomes False.
-                        .ConsignmentClientID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.CONSIGNMENTCLIENTID, True)
+                        .ConsignmentClientID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.CONSIGNMENTCLIENTID, True)
                     Else
                         .ConsignmentClientID = Nothing
                     End If
 
                     ' IsGasRegulator
                     If .AssetID.HasValue Then
-                        .IsGasRegulator = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Boolean)(Asset.Fields.ISGASREGULATOR, True)
+                        .IsGasRegulator = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.Asset.Fields.ISGASREGULATOR, True)
                     Else
                         .IsGasRegulator = False
                     End If
 
                     ' LocationID
                     If .AssetID.HasValue Then
-                        .LocationID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.LOCATIONID, True)
+                        .LocationID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.LOCATIONID, True)
                     Else
                         .LocationID = Nothing
                     End If
 
                     ' SalesOrderID
                     If .AssetID.HasValue Then
-                        .SalesOrderID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.SALESORDERID, True)
+                        .SalesOrderID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.SALESORDERID, True)
                     Else
                         .SalesOrderID = Nothing
                     End If
 
                     ' SalesOrderLineID
                     If .AssetID.HasValue Then
-                        .SalesOrderLineID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.SALESORDERLINEID, True)
+                        .SalesOrderLineID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.SALESORDERLINEID, True)
                     Else
                         .SalesOrderLineID = Nothing
                     End If
@@ -202,7 +202,7 @@ Namespace SalesOrderLine_CheckInPhoto.Editor
                     If .AssetID.HasValue Then
                         ' AssetNonPhotoStatusID is filled from the asset's PROVISIONALSTATUSID
                         ' column.
-                        .AssetNonPhotoStatusID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.PROVISIONALSTATUSID, True)
+                        .AssetNonPhotoStatusID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.PROVISIONALSTATUSID, True)
                     Else
                         .AssetNonPhotoStatusID = Nothing
                     End If
@@ -213,7 +213,7 @@ Namespace SalesOrderLine_CheckInPhoto.Editor
 
                     ' AssetStatusID
                     If .AssetID.HasValue Then
-                        .AssetStatusID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.ASSETSTATUSID, True)
+                        .AssetStatusID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.ASSETSTATUSID, True)
                     Else
                         .AssetStatusID = Nothing
                     End If
@@ -223,63 +223,63 @@ Namespace SalesOrderLine_CheckInPhoto.Editor
 
                     ' WorkflowTypeTrafficLightID
                     If .AssetID.HasValue Then
-                        .WorkflowTypeTrafficLightID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.WORKFLOWTYPETRAFFICLIGHTID, True)
+                        .WorkflowTypeTrafficLightID = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.WORKFLOWTYPETRAFFICLIGHTID, True)
                     Else
                         .WorkflowTypeTrafficLightID = Nothing
                     End If
 
                     ' CriticalFailureCategoryNameTextBox
                     If .AssetID.HasValue Then
-                        .CriticalFailureCategoryNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.CRITICALFAILURECATEGORYNAME, True)
+                        .CriticalFailureCategoryNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.CRITICALFAILURECATEGORYNAME, True)
                     Else
                         .CriticalFailureCategoryNameTextBox.Value = Nothing
                     End If
 
                     ' AssetModelNameTextBox
                     If .AssetID.HasValue Then
-                        .AssetModelNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.ASSETMODELNAME, True)
+                        .AssetModelNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.ASSETMODELNAME, True)
                     Else
                         .AssetModelNameTextBox.Value = Nothing
                     End If
 
                     ' AssetTypeNameTextBox
                     If .AssetID.HasValue Then
-                        .AssetTypeNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.ASSETTYPENAME, True)
+                        .AssetTypeNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.ASSETTYPENAME, True)
                     Else
                         .AssetTypeNameTextBox.Value = Nothing
                     End If
 
                     ' ConsignmentClientNameTextBox
                     If .AssetID.HasValue Then
-                        .ConsignmentClientNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.CONSIGNMENTCLIENTNAME, True)
+                        .ConsignmentClientNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.CONSIGNMENTCLIENTNAME, True)
                     Else
                         .ConsignmentClientNameTextBox.Value = Nothing
                     End If
 
                     ' ModelGroupNameTextBox
                     If .AssetID.HasValue Then
-                        .ModelGroupNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.MODELGROUPNAME, True)
+                        .ModelGroupNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.MODELGROUPNAME, True)
                     Else
                         .ModelGroupNameTextBox.Value = Nothing
                     End If
 
                     ' OwnerClientNameTextBox
                     If .AssetID.HasValue Then
-                        .OwnerClientNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.OWNERCLIENTNAME, True)
+                        .OwnerClientNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.OWNERCLIENTNAME, True)
                     Else
                         .OwnerClientNameTextBox.Value = Nothing
                     End If
 
                     ' ServiceContractFullRefTextBox
                     If .AssetID.HasValue Then
-                        .ServiceContractFullRefTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.SERVICECONTRACTFULLNAME, True)
+                        .ServiceContractFullRefTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.SERVICECONTRACTFULLNAME, True)
                     Else
                         .ServiceContractFullRefTextBox.Value = Nothing
                     End If
 
                     ' WorkflowTypeNameTextBox
                     If .AssetID.HasValue Then
-                        .WorkflowTypeNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.WORKFLOWTYPENAME, True)
+                        .WorkflowTypeNameTextBox.Value = Helpers.APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.WORKFLOWTYPENAME, True)
                     Else
                         .WorkflowTypeNameTextBox.Value = Nothing
                     End If

@@ -55,7 +55,7 @@ Public Class CustomMethods
           assetData = assetResults.Data
         Else
           ' Allow the user to select from the SearchResults
-          Dim result As RalnoRo.WinForms.Layout.Screens.ScreenResult = App.MainForm.OpenDialog(GetType(Asset.Selector.Configuration), New Asset.Selector.SpawnParameters With {.Search = _cfg.Fields.AssetSerialNoTextBox.Value})
+          Dim result As RalnoRo.WinForms.Layout.Screens.ScreenResult = RalnoRo.WinForms.Base.App.MainForm.OpenDialog(GetType(Asset.Selector.Configuration), New Asset.Selector.SpawnParameters With {.Search = _cfg.Fields.AssetSerialNoTextBox.Value})
           Dim selectorFields As Asset.Selector.Fields = result.Fields
           If result.Result <> Windows.Forms.DialogResult.Cancel Then
             .AssetID = selectorFields.AssetID
@@ -95,7 +95,7 @@ Public Class CustomMethods
 
       ' Perform standard logic
       _cfg.DataBinder.IsDirty = (.AssetSerialNoTextBox.Value IsNot Nothing)
-      _cfg.BusinessLogic.Main_RefreshControlPermissions()
+      _cfg.BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
       .AssetSerialNoTextBox.ResetPrevText()
 
       ' If valid Asset chosen then add the Check In Photo

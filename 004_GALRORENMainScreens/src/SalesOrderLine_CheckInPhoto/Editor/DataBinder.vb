@@ -91,8 +91,8 @@ Public Class DataBinder
 
 			' With a sales order line, values come from the cached line. Without one, they are
 			' looked up from the asset by AssetID instead.
-			If .SalesOrderLineID IsNot Nothing Then .AssetID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(SalesOrderLine.Fields.ASSETID, True)
-			If .SalesOrderLineID IsNot Nothing Then .AssetSerialNoTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.ASSETSERIALNO, True)
+			If .SalesOrderLineID IsNot Nothing Then .AssetID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ASSETID, True)
+			If .SalesOrderLineID IsNot Nothing Then .AssetSerialNoTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ASSETSERIALNO, True)
 			If .SalesOrderLineID Is Nothing AndAlso .AssetSerialNoTextBox.Value IsNot Nothing Then
 				' The validation handler is called directly, with no event args, to resolve a
 				' typed serial number when there is no line to read from.
@@ -100,44 +100,44 @@ Public Class DataBinder
 				If _cfg.CustomMethodResult.HasMessage Then MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage, False)
 			End If
 
-			If .SalesOrderLineID IsNot Nothing Then .ReturnReasonNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.RETURNREASONNAME, True)
-			If .SalesOrderLineID IsNot Nothing Then .StockCageStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.STOCKCAGESTOCKLOCATIONNAME, True)
+			If .SalesOrderLineID IsNot Nothing Then .ReturnReasonNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.RETURNREASONNAME, True)
+			If .SalesOrderLineID IsNot Nothing Then .StockCageStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.STOCKCAGESTOCKLOCATIONNAME, True)
 			If .SalesOrderLineID Is Nothing AndAlso .StockCageStockLocationNameTextBox.Value IsNot Nothing Then
 				_cfg.CustomMethodResult = _cfg.CustomMethods.StockCageStockLocationNameTextBox_Validated(.StockCageStockLocationNameTextBox, Nothing)
 				If _cfg.CustomMethodResult.HasMessage Then MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage, False)
 			End If
 
-			If .SalesOrderLineID IsNot Nothing Then .StockLayerStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.STOCKLAYERSTOCKLOCATIONNAME, True)
+			If .SalesOrderLineID IsNot Nothing Then .StockLayerStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.STOCKLAYERSTOCKLOCATIONNAME, True)
 			' Together with the next line, this clears the photo checkbox only on first load,
 			' whatever the line ID. After initialisation the user's tick is kept across refreshes.
 			If .SalesOrderLineID IsNot Nothing AndAlso Not _cfg.IsInitialised Then .HasCheckInPhotoCheckBox.IsChecked = False
 			If .SalesOrderLineID Is Nothing AndAlso Not _cfg.IsInitialised Then .HasCheckInPhotoCheckBox.IsChecked = False
-			If .SalesOrderLineID IsNot Nothing Then .ConsignmentClientID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(SalesOrderLine.Fields.CONSIGNMENTCLIENTID, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .ConsignmentClientID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.CONSIGNMENTCLIENTID, True)
-			If .SalesOrderLineID IsNot Nothing Then .IsGasRegulator = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(SalesOrderLine.Fields.ISGASREGULATOR, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .IsGasRegulator = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Boolean)(Asset.Fields.ISGASREGULATOR, True)
-			If .SalesOrderLineID IsNot Nothing Then .LocationID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(SalesOrderLine.Fields.LOCATIONID, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .LocationID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.LOCATIONID, True)
-			If .SalesOrderLineID IsNot Nothing Then .SalesOrderID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(SalesOrderLine.Fields.SALESORDERID, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .SalesOrderID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.SALESORDERID, True)
+			If .SalesOrderLineID IsNot Nothing Then .ConsignmentClientID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.CONSIGNMENTCLIENTID, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .ConsignmentClientID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.CONSIGNMENTCLIENTID, True)
+			If .SalesOrderLineID IsNot Nothing Then .IsGasRegulator = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ISGASREGULATOR, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .IsGasRegulator = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.Asset.Fields.ISGASREGULATOR, True)
+			If .SalesOrderLineID IsNot Nothing Then .LocationID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.LOCATIONID, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .LocationID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.LOCATIONID, True)
+			If .SalesOrderLineID IsNot Nothing Then .SalesOrderID = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.SALESORDERID, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .SalesOrderID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.SALESORDERID, True)
 			' This can give SalesOrderLineID a value taken from the asset. When it does, every
 			' later "Is Nothing" fallback is skipped and the cache branches below it run instead,
 			' so moving this line changes which source fills the remaining fields.
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .SalesOrderLineID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.SALESORDERLINEID, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .SalesOrderLineID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.SALESORDERLINEID, True)
 			' The non-photo status is taken from the asset's provisional status field.
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .AssetNonPhotoStatusID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.PROVISIONALSTATUSID, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .AssetStatusID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.ASSETSTATUSID, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .WorkflowTypeTrafficLightID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(Asset.Fields.WORKFLOWTYPETRAFFICLIGHTID, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .AssetNonPhotoStatusID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.PROVISIONALSTATUSID, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .AssetStatusID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.ASSETSTATUSID, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .WorkflowTypeTrafficLightID = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Asset.Fields.WORKFLOWTYPETRAFFICLIGHTID, True)
 
-			If .SalesOrderLineID IsNot Nothing Then .CriticalFailureCategoryNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.CRITICALFAILURECATEGORYNAME, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .CriticalFailureCategoryNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.CRITICALFAILURECATEGORYNAME, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .AssetModelNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.ASSETMODELNAME, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .AssetTypeNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.ASSETTYPENAME, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .ConsignmentClientNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.CONSIGNMENTCLIENTNAME, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .ModelGroupNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.MODELGROUPNAME, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .OwnerClientNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.OWNERCLIENTNAME, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .ServiceContractFullRefTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.SERVICECONTRACTFULLNAME, True)
-			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .WorkflowTypeNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(Asset.Fields.WORKFLOWTYPENAME, True)
+			If .SalesOrderLineID IsNot Nothing Then .CriticalFailureCategoryNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.CRITICALFAILURECATEGORYNAME, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .CriticalFailureCategoryNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.CRITICALFAILURECATEGORYNAME, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .AssetModelNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.ASSETMODELNAME, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .AssetTypeNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.ASSETTYPENAME, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .ConsignmentClientNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.CONSIGNMENTCLIENTNAME, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .ModelGroupNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.MODELGROUPNAME, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .OwnerClientNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.OWNERCLIENTNAME, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .ServiceContractFullRefTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.SERVICECONTRACTFULLNAME, True)
+			If .SalesOrderLineID Is Nothing AndAlso .AssetID IsNot Nothing Then .WorkflowTypeNameTextBox.Value = APSV.DataLayer.Asset.Get(.AssetID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.Asset.Fields.WORKFLOWTYPENAME, True)
 
 			' The status name and traffic light are read from the status record, so this runs only
 			' after the status IDs above are set.
@@ -146,7 +146,7 @@ Public Class DataBinder
 			If .SalesOrderLineID Is Nothing AndAlso .AssetStatusID IsNot Nothing Then .AssetStatusTrafficLightID = APSV.DataLayer.AssetStatus.Get(.AssetStatusID, False, False, False, False, False, False, False).GetSingleValue(Of Integer?)(AssetStatus.Fields.TRAFFICLIGHTID, True)
 			If .SalesOrderLineID Is Nothing AndAlso .AssetStatusID IsNot Nothing Then .PrevAssetStatusName = APSV.DataLayer.AssetStatus.Get(.AssetStatusID, False, False, False, False, False, False, False).GetSingleValue(Of String)(AssetStatus.Fields.ASSETSTATUSNAME, True)
 
-			If .SalesOrderLineID IsNot Nothing Then .AssetStatusNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(SalesOrderLine.Fields.ASSETSTATUSNAME, True)
+			If .SalesOrderLineID IsNot Nothing Then .AssetStatusNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ASSETSTATUSNAME, True)
 			If .SalesOrderLineID Is Nothing AndAlso .AssetStatusID IsNot Nothing Then .AssetStatusNameTextBox.Value = APSV.DataLayer.AssetStatus.Get(.AssetStatusID, False, False, False, False, False, False, False).GetSingleValue(Of String)(AssetStatus.Fields.ASSETSTATUSNAME, True)
 
 

@@ -153,7 +153,7 @@ Namespace SalesOrderLine_Conveyor.List
 				Select Case Fields.Tabs.SelectedTab
 					Case "Grid"
 						If IsContentShowing Then
-							_businessLogic.RefreshGrids_GridTab()
+							_businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
 						End If
 						' Stops straight after a failed grid refresh, skipping state, focus and
 						' menu updates. The Finally block still runs.

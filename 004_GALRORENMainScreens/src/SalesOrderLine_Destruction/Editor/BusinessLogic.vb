@@ -33,7 +33,7 @@ Namespace SalesOrderLine_Destruction.Editor
 		Public Sub KeyDown(e As System.Windows.Forms.KeyEventArgs)
 			Try
 				With _cfg
-					If e.KeyCode = Keys.F7 Then .SelectNextControl(_cfg.Screen.ActiveControl)
+					If e.KeyCode = Keys.F7 Then .SelectNextControl(_cfg.Screen.ActiveControl, True)
 					If e.KeyCode = Keys.F8 Then .SelectNextControl(_cfg.Screen.ActiveControl, True)
 					If e.KeyCode = Keys.F12 Then .Fields.MainSaveButton.Highlight()
 					' Alt+S and Alt+C act only while their button is enabled, so a shortcut cannot

@@ -11,13 +11,13 @@ Module SCREENDATA
 	''' </summary>
 	Public Function IsValid() As Boolean
 		If (CacheItem Is Nothing) Then Return False
-		If (Not Asset_Search.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now) Then
+		If (Not GALROREN.Common.Helpers.APSV.DataLayer.Asset_Search.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= DateTime.Now) Then
 			CacheItem = Nothing
 			Return False
 		End If
 		' The combo's cache item is optional; when it is Nothing, only the main item decides.
 		If (SIMRecoveredYNAnswerIDComboBox_CACHEITEM IsNot Nothing) Then
-			If (Not YNAnswer_YesNo.CacheExists(SIMRecoveredYNAnswerIDComboBox_CACHEITEM.CacheItemID) Or SIMRecoveredYNAnswerIDComboBox_CACHEITEM.ExpiryDateTime <= DateTime.Now) Then
+			If (Not GALROREN.Common.Helpers.APSV.DataLayer.YNAnswer_YesNo.CacheExists(SIMRecoveredYNAnswerIDComboBox_CACHEITEM.CacheItemID) Or SIMRecoveredYNAnswerIDComboBox_CACHEITEM.ExpiryDateTime <= DateTime.Now) Then
 				SIMRecoveredYNAnswerIDComboBox_CACHEITEM = Nothing
 				Return False
 			End If

@@ -390,7 +390,7 @@ Namespace SalesOrderLine_Destruction.List
 
 				' If this call fails, totals are not recalculated. The grid is still refreshed so
 				' it shows the stored data, and False is returned.
-				Dim result = SalesOrderLine_Destroy.Execute(DirectCast(row.Value(Fields.Grid_Columns.SalesOrderLineID), System.Nullable(Of Global.System.Int32)), True, Nothing, False, Nothing, Nothing)
+				Dim result = GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_Destroy.Execute(DirectCast(row.Value(Fields.Grid_Columns.SalesOrderLineID), System.Nullable(Of Global.System.Int32)), True, Nothing, False, Nothing, Nothing)
 				If Not result.Success Then
 					success = False
 					' Validation failures are only shown to the user. Any other failure is also
@@ -404,7 +404,7 @@ Namespace SalesOrderLine_Destruction.List
 				' Totals are recalculated only after the destroy call succeeded. A failure here
 				' still refreshes the grid, since the first call has already succeeded, and the
 				' function returns False.
-				result = SalesOrder_CalcTotals.Execute(DirectCast(row.Value(Fields.Grid_Columns.SalesOrderID), System.Nullable(Of Global.System.Int32)), Nothing, Nothing, Nothing, False, Nothing)
+				result = GALROREN.Common.Helpers.APSV.DataLayer.SalesOrder_CalcTotals.Execute(DirectCast(row.Value(Fields.Grid_Columns.SalesOrderID), System.Nullable(Of Global.System.Int32)), Nothing, Nothing, Nothing, False, Nothing)
 				If Not result.Success Then
 					success = False
 					If result.IsNotValidation Then MainForm.LogScreenProcResultError(result, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrderLine_Destruction\SalesOrderLine_Destruction.List\BusinessLogic.vb", "UndoDestruction")

@@ -377,7 +377,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
                 FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM = APSV.DataLayer.ReturnReason.Get(False)
                 If Not FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM)
 
-                .ReturnReasonIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM.Data, ReturnReason.Fields.RETURNREASONID, ReturnReason.Fields.RETURNREASONNAME)
+                .ReturnReasonIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONID, GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)
                 'set defaults at load after refreshing
                 FILTER_PANEL_DATA.ManufacturerID_CACHEITEM = APSV.DataLayer.Manufacturer.Get()
                 If Not FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM)

@@ -88,7 +88,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedBreakdown.List
               Dim salesOrderLineID = rowError.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName)
 
               If salesOrderLineID.HasValue Then
-                Dim matchingRows = workingData.Rows.Cast(Of Object)().Select(Function(row) CType(row, DataRow)).Where(Function(row) (row.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName) = salesOrderLineID)).Select(Function(row) row)
+                Dim matchingRows = workingData.Rows.Cast(Of Object)().Select(Function(row) CType(row, DataRow)).Where(Function(row) Nullable.Equals(row.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName), salesOrderLineID)).Select(Function(row) row)
 
                 If Not matchingRows.Any() Then
                   Dim errorText = rowError.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)

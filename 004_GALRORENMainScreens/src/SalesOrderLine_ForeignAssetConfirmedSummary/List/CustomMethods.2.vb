@@ -28,7 +28,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedSummary.List
 	''' </summary>
 	Module Grid_DATA
 
-		Public Property CacheItem As CacheItem
+		Public Property CacheItem As GALROREN.Common.DAL.Framework.CacheItem
 
 		Public Function IsValid() As Boolean
 

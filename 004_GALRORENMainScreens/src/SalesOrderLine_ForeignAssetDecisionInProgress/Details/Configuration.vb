@@ -243,7 +243,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 						If IsAbortAndClose Then
 							Exit Sub
 						End If
-						_businessLogic.Main_RefreshControlPermissions()
+						_businessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 				End Select
 				Fields.HeaderPanelSubTitleLabel.Caption = DataBinder.GetScreenSubTitle()
 				ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
@@ -267,7 +267,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 					' Clearing IsDirty means the next Refresh rebinds only if the screen is not
 					' initialised or the data is invalid.
 					DataBinder.IsDirty = False
-					BusinessLogic.Main_RefreshControlPermissions()
+					BusinessLogic.Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 					My.Forms.MainForm.ScreenCriticalError(Me)
 				End If
 			End Try

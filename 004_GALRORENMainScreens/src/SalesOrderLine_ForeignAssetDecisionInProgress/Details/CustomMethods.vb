@@ -42,7 +42,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 			' When the grid has not been edited, no rows are filtered out, so every row in the
 			' grid counts as selected.
 			If flds.Grid.IsDirty Then
-				selectedAssets = selectedAssets.Filter(SalesOrderLine_ForeignAssetDecisionInProgressList.Fields.ISSELECTED, True)
+				selectedAssets = Helpers.GeneralHelpers.Filter(selectedAssets, SalesOrderLine_ForeignAssetDecisionInProgressList.Fields.ISSELECTED, True)
 			End If
 
 			' An empty selection stops the save with a validation message before the user is asked

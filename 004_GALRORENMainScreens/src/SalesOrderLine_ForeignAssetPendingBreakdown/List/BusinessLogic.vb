@@ -84,7 +84,7 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 					ElseIf e.KeyCode = Keys.F4 Then
 						' A filter column width of 0 means the panel is collapsed, so F4
 						' highlights whichever button would switch the panel to the other state.
-						If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0F Then
+						If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0F Then
 							_cfg.Fields.FilterPanelExpandButton.Highlight()
 						Else
 							_cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -194,7 +194,7 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 		Public Sub CollapseFilterButton_Click(sender As Object, e As EventArgs)
 			App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
 			' After collapsing, focus moves to the first control in the content panel.
-			_cfg.SelectNextControl(CType(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL), TableLayoutPanel).Controls(0), Control), True)
+			_cfg.SelectNextControl(CType(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL), TableLayoutPanel).Controls(0), Control), True)
 		End Sub
 
 		Public Sub ExpandFilterButton_Click(sender As Object, e As EventArgs)

@@ -53,7 +53,7 @@ Public Class BusinessLogic
         If e.KeyCode = Keys.F4 Then
           ' A zero-width expanded filter column means the panel is collapsed, so F4 highlights the
           ' expand button; otherwise it highlights the collapse button.
-          If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+          If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
             .Fields.FilterPanelExpandButton.Highlight()
           Else
             _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -179,7 +179,7 @@ Public Class BusinessLogic
     App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
     ' Focus moves into the content panel once the filters are hidden. This assumes the content
     ' panel holds at least one control.
-    _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing).Controls(0), True) 'Setting focus to the content panel
+    _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing).Controls(0), True) 'Setting focus to the content panel
   End Sub
 
   Public Sub ExpandFilterButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -287,7 +287,7 @@ Public Class DataBinder
       If Not FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Success Then
          Throw New ScreenDataException(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM, False, False)
       End If
-      FLD.ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, Manufacturer.Fields.MANUFACTURERID, Manufacturer.Fields.MANUFACTURERNAME)
+      FLD.ManufacturerIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERID, GALROREN.Common.DAL.Silos.Manufacturer.Fields.MANUFACTURERNAME)
 
       ' The dependent lists below are filled only when their parent filter has a value. Otherwise
       ' their selection is cleared and the control is made visible but not enabled.

@@ -130,7 +130,7 @@ Namespace SalesOrderLine_Report.Details
                                 ' in this comparison and never matches. When several fetched rows
                                 ' share the client ID, only the first one takes the error row's
                                 ' values.
-                                Dim newRow As IEnumerable(Of DataRow) = From row As DataRow In table.Rows Where row.Field(Of Integer?)(Fields.SalesOrderLine_Summary_ReportGrid_Columns.ConsignmentClientID.ColumnName) = ConsignmentClientID Select row
+                                Dim newRow As IEnumerable(Of DataRow) = From row As DataRow In table.AsEnumerable() Where row.Field(Of Integer?)(Fields.SalesOrderLine_Summary_ReportGrid_Columns.ConsignmentClientID.ColumnName) = ConsignmentClientID Select row
 
                                 If Not newRow.Any Then
 

@@ -1,6 +1,6 @@
 Imports GALROREN.Common.Constant
 Imports GALROREN.Common
-Imports APSV = GALROREN.Common.Helpers.APSV.DataLayer
+Imports APSV = GALROREN.Common.Helpers.APSV
 
 Namespace SalesOrderLine_Report.Details
 
@@ -25,7 +25,7 @@ Namespace SalesOrderLine_Report.Details
                 If IsNothing(ConsignmentClientID_CACHEITEM) Then Return False
                 ' An expiry equal to now counts as expired. A stale item is set to Nothing, so the
                 ' next call fails at the Nothing check without asking the cache.
-                If (False = APSV.Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID)) OrElse (Date.Compare(ConsignmentClientID_CACHEITEM.ExpiryDateTime, System.DateTime.Now) <= 0) Then
+                If (False = APSV.DataLayer.Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID)) OrElse (Date.Compare(ConsignmentClientID_CACHEITEM.ExpiryDateTime, System.DateTime.Now) <= 0) Then
                     ConsignmentClientID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -34,7 +34,7 @@ Namespace SalesOrderLine_Report.Details
 
             If fields.AssetTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ALLOW_BY_PERMISSION Then
                 If IsNothing(AssetTypeID_CACHEITEM) Then Return False
-                If (False = APSV.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID)) OrElse (Date.Compare(AssetTypeID_CACHEITEM.ExpiryDateTime, System.DateTime.Now) <= 0) Then
+                If (False = APSV.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID)) OrElse (Date.Compare(AssetTypeID_CACHEITEM.ExpiryDateTime, System.DateTime.Now) <= 0) Then
                     AssetTypeID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -42,7 +42,7 @@ Namespace SalesOrderLine_Report.Details
 
             If fields.AssetModelIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ALLOW_BY_PERMISSION Then
                 If IsNothing(AssetModelID_CACHEITEM) Then Return False
-                If (False = APSV.AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID)) OrElse (Date.Compare(AssetModelID_CACHEITEM.ExpiryDateTime, System.DateTime.Now) <= 0) Then
+                If (False = APSV.DataLayer.AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID)) OrElse (Date.Compare(AssetModelID_CACHEITEM.ExpiryDateTime, System.DateTime.Now) <= 0) Then
                     AssetModelID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -51,7 +51,7 @@ Namespace SalesOrderLine_Report.Details
 
             If fields.FilterServiceTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ALLOW_BY_PERMISSION Then
                 If IsNothing(FilterServiceTypeID_CACHEITEM) Then Return False
-                If (False = APSV.ServiceType.CacheExists(FilterServiceTypeID_CACHEITEM.CacheItemID)) OrElse (Date.Compare(FilterServiceTypeID_CACHEITEM.ExpiryDateTime, System.DateTime.Now) <= 0) Then
+                If (False = APSV.DataLayer.ServiceType.CacheExists(FilterServiceTypeID_CACHEITEM.CacheItemID)) OrElse (Date.Compare(FilterServiceTypeID_CACHEITEM.ExpiryDateTime, System.DateTime.Now) <= 0) Then
                     FilterServiceTypeID_CACHEITEM = Nothing
                     Return False
                 End If
@@ -60,7 +60,7 @@ Namespace SalesOrderLine_Report.Details
 
             If fields.FilterServiceContractIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.ALLOW_BY_PERMISSION Then
                 If IsNothing(FilterServiceContractID_CACHEITEM) Then Return False
-                If (False = APSV.ServiceContract_SimpleList.CacheExists(FilterServiceContractID_CACHEITEM.CacheItemID)) OrElse (Date.Compare(FilterServiceContractID_CACHEITEM.ExpiryDateTime, System.DateTime.Now) <= 0) Then
+                If (False = APSV.DataLayer.ServiceContract_SimpleList.CacheExists(FilterServiceContractID_CACHEITEM.CacheItemID)) OrElse (Date.Compare(FilterServiceContractID_CACHEITEM.ExpiryDateTime, System.DateTime.Now) <= 0) Then
                     FilterServiceContractID_CACHEITEM = Nothing
                     Return False
                 End If

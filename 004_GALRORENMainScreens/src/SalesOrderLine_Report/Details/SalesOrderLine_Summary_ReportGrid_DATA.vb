@@ -1,5 +1,5 @@
 Imports GALROREN.Common
-Imports APSV = GALROREN.Common.Helpers.APSV.DataLayer
+Imports APSV = GALROREN.Common.Helpers.APSV
 
 Namespace SalesOrderLine_Report.Details
 
@@ -14,7 +14,7 @@ Namespace SalesOrderLine_Report.Details
         Public Function IsValid() As Boolean
             If (IsNothing(CacheItem)) Then Return False
             ' An expiry time equal to now already counts as expired, because Compare returns zero.
-            If (APSV.SalesOrderLine_Summary_ReportList.CacheExists(CacheItem.CacheItemID) = False) OrElse (Date.Compare(CacheItem.ExpiryDateTime, System.DateTime.Now) <= 0) Then
+            If (APSV.DataLayer.SalesOrderLine_Summary_ReportList.CacheExists(CacheItem.CacheItemID) = False) OrElse (Date.Compare(CacheItem.ExpiryDateTime, System.DateTime.Now) <= 0) Then
                 CacheItem = Nothing
                 Return False
             End If

@@ -120,7 +120,7 @@ Public Class BusinessLogic
 
                     ' A zero-width filter column means the panel is collapsed, so F4 highlights
                     ' Expand. Otherwise it highlights Collapse.
-                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                         _cfg.Fields.FilterPanelExpandButton.Highlight()
                     Else
                         _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -354,7 +354,7 @@ Public Class BusinessLogic
         App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
         ' After collapsing, focus moves to the first control of the content panel. After
         ' expanding, it moves to the first filter.
-        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
+        _cfg.SelectNextControl(CType(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL, Nothing), TableLayoutPanel).Controls(0), True)
     End Sub
 
     Public Sub ExpandFilterButton_Click(sender As Object, e As EventArgs)
@@ -381,7 +381,7 @@ Public Class BusinessLogic
 
                 WFSV.IsSuppressEvents = True
                 If .ConsignmentClientIDFilterComboBox.SelectedValue IsNot Nothing Then
-                    .ConsignmentClientID = APSV.DataLayer.Client.Get(.ConsignmentClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Integer?)(Client.Fields.CLIENTID, True)
+                    .ConsignmentClientID = APSV.DataLayer.Client.Get(.ConsignmentClientIDFilterComboBox.SelectedValue).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Client.Fields.CLIENTID, True)
                 Else
                     .ConsignmentClientID = Nothing
                 End If
@@ -449,7 +449,7 @@ Public Class BusinessLogic
 
                 WFSV.IsSuppressEvents = True
                 If .AssetTypeIDFilterComboBox.SelectedValue IsNot Nothing Then
-                    .AssetTypeID = APSV.DataLayer.AssetType.Get(.AssetTypeIDFilterComboBox.SelectedValue).GetSingleValue(Of Integer?)(AssetType.Fields.ASSETTYPEID, True)
+                    .AssetTypeID = APSV.DataLayer.AssetType.Get(.AssetTypeIDFilterComboBox.SelectedValue).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.AssetType.Fields.ASSETTYPEID, True)
                 Else
                     .AssetTypeID = Nothing
                 End If

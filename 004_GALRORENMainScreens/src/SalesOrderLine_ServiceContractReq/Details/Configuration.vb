@@ -231,14 +231,14 @@ Namespace SalesOrderLine_ServiceContractReq.Details
         Select Case Fields.Tabs.SelectedTab
           Case "Grid"
             If IsContentShowing Then
-              _businessLogic.RefreshGrids_GridTab()
+              _businessLogic.RefreshGrids_GridTab(Nothing, Nothing)
             End If
 
             ' The grid refresh can flag an abort. Stop here so permissions and PostRefresh do not
             ' run. The Finally block still reports it.
             If IsAbortAndClose Then Exit Sub
 
-            _businessLogic.Grid_RefreshControlPermissions()
+            _businessLogic.Grid_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
         End Select
 
@@ -280,7 +280,7 @@ Namespace SalesOrderLine_ServiceContractReq.Details
         If IsAbortAndClose Then
           If IsNotValidation Then
             _dataBinder.IsDirty = False
-            _businessLogic.Grid_RefreshControlPermissions()
+            _businessLogic.Grid_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
             My.Forms.MainForm.ScreenCriticalError(Me)
           End If
         End If

@@ -154,7 +154,7 @@ Public Class DataBinder
             ' stored counterpart and is re-added as a new row.
             If primaryKeyValue.HasValue Then
               ' existing error row
-              Dim rows = From row As DataRow In dt.Rows Where row.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName) = primaryKeyValue
+              Dim rows = From row As DataRow In dt.AsEnumerable() Where row.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName) = primaryKeyValue
 
               Dim gridRow = (From row In rows Select row).ToArray
               ' The saved row is no longer returned by the current filters, so its error is

@@ -100,7 +100,7 @@ Namespace SalesOrderLine_ServiceContractReqSummary.List
                     _view = New View(Me)
                 End If
 
-                Fields.Tabs.SelectDefaultTab(createIfNotExists:=True)
+                Fields.Tabs.SelectDefaultTab(True)
                 _view.Initialise()
 
             Catch ex As ScreenDataException

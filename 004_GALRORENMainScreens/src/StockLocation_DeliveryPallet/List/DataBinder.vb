@@ -43,7 +43,7 @@ Namespace StockLocation_DeliveryPallet.List
                     .SalesOrderFullName = Nothing
                 End If
                 If .SalesOrderID IsNot Nothing Then
-                    .SalesOrderFullName = APSV.DataLayer.SalesOrder.Get(.SalesOrderID, Nothing).GetSingleValue(Of String)(SalesOrder.Fields.SALESORDERFULLNAME, True)
+                    .SalesOrderFullName = APSV.DataLayer.SalesOrder.Get(.SalesOrderID, Nothing).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrder.Fields.SALESORDERFULLNAME, True)
                 End If
                 WFSV.IsSuppressEvents = False
                 ' Loading values from the data layer is not a user edit, so the binder is marked
@@ -289,7 +289,7 @@ Namespace StockLocation_DeliveryPallet.List
 
                 ' Refresh the salesOrder lookup field to ensure the description is correct.
                 If .SalesOrderID IsNot Nothing Then
-                    .SalesOrderFullName = APSV.DataLayer.SalesOrder.Get(.SalesOrderID, Nothing).GetSingleValue(Of String)(SalesOrder.Fields.SALESORDERFULLNAME, True)
+                    .SalesOrderFullName = APSV.DataLayer.SalesOrder.Get(.SalesOrderID, Nothing).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrder.Fields.SALESORDERFULLNAME, True)
                 End If
                 WFSV.IsSuppressEvents = False
             End With

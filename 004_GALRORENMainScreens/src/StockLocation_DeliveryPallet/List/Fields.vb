@@ -18,7 +18,7 @@ Namespace StockLocation_DeliveryPallet.List
 	''' pallet list. Nothing is laid out here.
 	''' </summary>
 	Public Class Fields
-		Inherits IFields
+		Implements IFields
 		''' <summary>
 		''' Set once in the constructor and used only to pass to the tab strip's key handlers.
 		''' </summary>

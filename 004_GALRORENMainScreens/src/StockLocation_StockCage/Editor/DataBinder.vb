@@ -324,7 +324,7 @@ Namespace StockLocation_StockCage.Editor
         If Not SCREENDATA.StockCageReturnReasonIDComboBox_CACHEITEM.Success Then
           Throw New ScreenDataException(SCREENDATA.StockCageReturnReasonIDComboBox_CACHEITEM, False, False)
         End If
-        .StockCageReturnReasonIDComboBox.Initialize(SCREENDATA.StockCageReturnReasonIDComboBox_CACHEITEM.Data, ReturnReason.Fields.RETURNREASONID, ReturnReason.Fields.RETURNREASONNAME)
+        .StockCageReturnReasonIDComboBox.Initialize(SCREENDATA.StockCageReturnReasonIDComboBox_CACHEITEM.Data, GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONID, GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)
         If .StockLocationID IsNot Nothing Then
           .StockCageReturnReasonIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Int32?)(STOCKCAGESTOCKLOCATION.STOCKCAGERETURNREASONID, True)
         End If

@@ -238,7 +238,7 @@ Namespace StockLocation_StockCage.List
                 ' ReturnReason
                 FILTER_PANEL_DATA.StockCageReturnReasonID_CACHEITEM = APSV.DataLayer.ReturnReason.Get(False)
                 If Not FILTER_PANEL_DATA.StockCageReturnReasonID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.StockCageReturnReasonID_CACHEITEM)
-                .StockCageReturnReasonIDFilterComboBox.Initialize(FILTER_PANEL_DATA.StockCageReturnReasonID_CACHEITEM.Data, ReturnReason.Fields.RETURNREASONID, ReturnReason.Fields.RETURNREASONNAME)
+                .StockCageReturnReasonIDFilterComboBox.Initialize(FILTER_PANEL_DATA.StockCageReturnReasonID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONID, GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)
 
                 ' AssetTypeID
                 FILTER_PANEL_DATA.AssetTypeID_CACHEITEM = APSV.DataLayer.AssetType_SimpleList.Get()

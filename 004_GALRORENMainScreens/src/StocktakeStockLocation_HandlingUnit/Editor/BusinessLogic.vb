@@ -128,7 +128,7 @@ Public Class BusinessLogic
                     ' With no location chosen, LocationID, the name and the cage count are all
                     ' cleared, and the stocktake list is hidden.
                     If .HandlingUnitStockLocationID.HasValue Then
-                        .LocationID = GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_HandlingUnit.Get(.HandlingUnitStockLocationID).GetSingleValue(Of Integer?)(StockLocation_HandlingUnit.Fields.LOCATIONID, True)
+                        .LocationID = GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_HandlingUnit.Get(.HandlingUnitStockLocationID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockLocation_HandlingUnit.Fields.LOCATIONID, True)
                     Else
                         .LocationID = Nothing
                     End If
@@ -136,12 +136,12 @@ Public Class BusinessLogic
                     ' stocktake list is fetched by LocationID and StocktakeTypeID together.
                     LocationID_TextChanged(sender, e)
                     If .HandlingUnitStockLocationID.HasValue Then
-                        .HandlingUnitStockLocationNameTextBox.Value = GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_HandlingUnit.Get(.HandlingUnitStockLocationID).GetSingleValue(Of String)(StockLocation_HandlingUnit.Fields.STOCKLOCATIONNAME, True)
+                        .HandlingUnitStockLocationNameTextBox.Value = GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_HandlingUnit.Get(.HandlingUnitStockLocationID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.StockLocation_HandlingUnit.Fields.STOCKLOCATIONNAME, True)
                     Else
                         .HandlingUnitStockLocationNameTextBox.Value = Nothing
                     End If
                     If .HandlingUnitStockLocationID.HasValue Then
-                        .StockCageCountTextBox.Value = GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_HandlingUnit.Get(.HandlingUnitStockLocationID).GetSingleValue(Of Integer?)(StockLocation_HandlingUnit.Fields.STOCKCAGECOUNT, True)
+                        .StockCageCountTextBox.Value = GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_HandlingUnit.Get(.HandlingUnitStockLocationID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.StockLocation_HandlingUnit.Fields.STOCKCAGECOUNT, True)
                     Else
                         .StockCageCountTextBox.Value = Nothing
                     End If
