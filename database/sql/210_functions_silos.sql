@@ -5312,33 +5312,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchLoad_Dispatch', "usp_processdispatchload_dispatch"."dispatchloadid", '@DispatchLoadID=' || coalesce($1::text, 'NULL'));
 END $$;
 
--- Silos/DispatchLoad_List
-CREATE TYPE dbo."usp_getdispatchload_list_row" AS ("dispatchdate" date, "dispatchloadid" integer, "dispatchloadstatusname" text, "dispatchpalletcount" integer, "drivername" text, "haulierid" integer, "hauliername" text, "loadtypeid" integer, "loadtypename" text, "trafficlightid" integer, "vehiclereg" text, "haulierbookingref" text, "filterdispatchloadstatusid" integer, "dispatchloadnotext" text, "dispatchloadno" integer, "isallopen" boolean, "dispatchtoclientnametext" text, "dispatchtoshortaddress" text, "ischargeable" boolean);
-CREATE FUNCTION dbo."usp_getdispatchload_list"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchload_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchdate",
-           t."dispatchloadid",
-           t."dispatchloadstatusname",
-           t."dispatchpalletcount",
-           t."drivername",
-           t."haulierid",
-           (SELECT x."hauliername" FROM dbo."haulier" x WHERE x."haulierid" = t."haulierid"),
-           t."loadtypeid",
-           (SELECT x."loadtypename" FROM dbo."loadtype" x WHERE x."loadtypeid" = t."loadtypeid"),
-           t."trafficlightid",
-           t."vehiclereg",
-           t."haulierbookingref",
-           t."filterdispatchloadstatusid",
-           t."dispatchloadnotext",
-           t."dispatchloadno",
-           t."isallopen",
-           t."dispatchtoclientnametext",
-           t."dispatchtoshortaddress",
-           t."ischargeable"
-    FROM dbo."dispatchload" t
-    ORDER BY t."dispatchloadid"
-$$;
-
 -- Silos/DispatchLoad_SimpleList
 CREATE TYPE dbo."usp_getdispatchload_simplelist_row" AS ("dispatchloadid" integer, "dispatchloadnotext" text, "isallopen" boolean);
 CREATE FUNCTION dbo."usp_getdispatchload_simplelist"("isallopen" boolean DEFAULT NULL)
@@ -7587,22 +7560,6 @@ RETURNS SETOF dbo."usp_getrepatassetaction_invalidimport_row" LANGUAGE sql STABL
            t."shorterrormessage",
            t."repatassetactionid",
            t."repatassetactionimportid"
-    FROM dbo."repatassetaction" t
-    ORDER BY t."repatassetactionid"
-$$;
-
--- Silos/RepatAssetAction_List
-CREATE TYPE dbo."usp_getrepatassetaction_list_row" AS ("ownerclientid" integer, "ownerclientname" text, "repatassetactionid" integer, "addedtext" text, "importstatusname" text, "trafficlightid" integer, "shortactiontext" text, "importstatusid" integer);
-CREATE FUNCTION dbo."usp_getrepatassetaction_list"()
-RETURNS SETOF dbo."usp_getrepatassetaction_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."ownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."repatassetactionid",
-           t."addedtext",
-           (SELECT x."importstatusname" FROM dbo."importstatus" x WHERE x."importstatusid" = t."importstatusid"),
-           t."trafficlightid",
-           t."shortactiontext",
-           t."importstatusid"
     FROM dbo."repatassetaction" t
     ORDER BY t."repatassetactionid"
 $$;

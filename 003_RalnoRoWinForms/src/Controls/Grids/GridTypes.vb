@@ -228,7 +228,7 @@ Namespace Controls.Grids
         ' data, data action, unique, required), max length, min and max value, security group, summary
         ' type and format, a flag, the new row's value, alignment, combo value and display members,
         ' drop-down menu items, display and export formats, the column that enables the cell.
-        Public Sub New(columnName As String, columnType As ColumnType, Optional caption As String = Nothing, Optional width As Integer? = Nothing,
+        Public Sub New(columnName As String, Optional columnType As ColumnType = ColumnType.TextBox, Optional caption As String = Nothing, Optional width As Integer? = Nothing,
                        Optional pinnedPosition As PinnedColumnPosition = PinnedColumnPosition.None, Optional designPermissionType As PermissionType? = Nothing,
                        Optional isDataBound As Boolean = False, Optional isDataAction As Boolean = False, Optional isUnique As Boolean = False,
                        Optional isRequired As Boolean = False, Optional maxLength As Integer? = Nothing, Optional minValue As Object = Nothing,

@@ -31,7 +31,7 @@ Public Class BusinessLogic
 
                     ' A filter column width of 0 means the panel is collapsed, so F4 highlights
                     ' whichever button would toggle it.
-                    If RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                    If RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                         _cfg.Fields.FilterPanelExpandButton.Highlight() 'Highlights the button on the screen
                     Else
                         _cfg.Fields.FilterPanelCollapseButton.Highlight() 'Highlights the button on the screen

@@ -126,7 +126,7 @@ Namespace AssetPreCheckInItem_Summary.List
     Public Overrides Sub ApplyInitialPermissions()
 
       With Me.Fields
-        CType(.GridTab, BaseControl).ControlPermissions.ApplyPermissionType()
+        .GridTab.ControlPermissions.ApplyPermissionType()
         CType(.AddedFromDateFilterDatePicker, BaseControl).ControlPermissions.ApplyPermissionType()
         CType(.AddedToDateFilterDatePicker, BaseControl).ControlPermissions.ApplyPermissionType()
       End With

@@ -104,7 +104,7 @@ Public Class BusinessLogic
                     ' Rows without a ClientPriceReviewID are ignored, since the editor needs an ID
                     ' to open.
                     If row.Value(.Grid_Columns.ClientPriceReviewID) IsNot Nothing Then
-                        Dim spawnParam As New GALROREN.Main.Screens.ClientPriceReview.Editor.SpawnParameters() With {.ClientPriceReviewID = row.Value(.Grid_Columns.ClientPriceReviewID)}
+                        Dim spawnParam As New GALROREN.Main.Screens.ClientPriceReview.Editor.SpawnParameters() With {.ClientPriceReviewID = row.Value(_cfg.Fields.Grid_Columns.ClientPriceReviewID)}
                         Dim b As RalnoRo.WinForms.Layout.Screens.ScreenResult = RalnoRo.WinForms.Base.App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.ClientPriceReview.Editor.Configuration), spawnParam)
                         ' The list is refreshed after any result other than Cancel. A cancelled
                         ' dialog still refreshes when it reports row version validation.

@@ -54,7 +54,7 @@ Namespace ClientPriceReview.List
 			With _cfg.Fields
 				Try
 					'Get data for the Grid
-					Grid_DATA.CacheItem = ClientPriceReview_List.Get(
+					Grid_DATA.CacheItem = GALROREN.Common.Helpers.APSV.DataLayer.ClientPriceReview_List.Get(
 						CType(.NextPriceReviewDueFromDateFilterDatePicker, WinForms.Controls.DateTimePickers.DateTimePicker).Value,
 						CType(.NextPriceReviewDueToDateFilterDatePicker, WinForms.Controls.DateTimePickers.DateTimePicker).Value,
 						CType(.PriceReviewFromDateFilterDatePicker, WinForms.Controls.DateTimePickers.DateTimePicker).Value,
@@ -176,7 +176,7 @@ Namespace ClientPriceReview.List
 					CType(.NextPriceReviewDueToDateFilterDatePicker, WinForms.Controls.DateTimePickers.DateTimePicker).Value = Nothing
 				End If
 
-				FILTER_PANEL_DATA.ClientID_CACHEITEM = Client_SimpleList.Get(Nothing, False, False, False, False, False, False, False, False, Nothing)
+				FILTER_PANEL_DATA.ClientID_CACHEITEM = GALROREN.Common.Helpers.APSV.DataLayer.Client_SimpleList.Get(Nothing, False, False, False, False, False, False, False, False, Nothing)
 				If Not FILTER_PANEL_DATA.ClientID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientID_CACHEITEM, False, False)
 				.ClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientID_CACHEITEM.Data, DAL.Silos.Client_SimpleList.Fields.CLIENTID, DAL.Silos.Client_SimpleList.Fields.CLIENTNAME)
 

@@ -65,7 +65,7 @@ Namespace ClientPriceReview_FullList.List
       Finally
         ' This runs on every exit path, including Exit Sub, so any abort flag set by either Catch
         ' ends in ScreenCriticalError.
-        If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 
@@ -88,7 +88,7 @@ Namespace ClientPriceReview_FullList.List
       With _cfg.Fields
         Select Case buttonName
 
-          Case Fields.Grid_Buttons.GRID_ADDCLIENTPRICEREVIEWBUTTON.ToString
+          Case Constants.GRID_ADDCLIENTPRICEREVIEWBUTTON
             ' A row without a ClientID does nothing. The same guard is repeated for each button,
             ' since every target screen is opened for one client.
             If row.Value(Fields.Grid_Columns.ClientID) Is Nothing Then Exit Sub
@@ -104,7 +104,7 @@ Namespace ClientPriceReview_FullList.List
 
             _cfg.Refresh()
 
-          Case Fields.Grid_Buttons.GRID_VIEWCLIENTPRICEREVIEWBUTTON.ToString
+          Case Constants.GRID_VIEWCLIENTPRICEREVIEWBUTTON
 
             If row.Value(Fields.Grid_Columns.ClientID) Is Nothing Then Exit Sub
 
@@ -114,7 +114,7 @@ Namespace ClientPriceReview_FullList.List
                                                          .ClientID = row.Value(Fields.Grid_Columns.ClientID)
                                                         }, False)
 
-          Case Fields.Grid_Buttons.GRID_VIEWCLIENTPRICEBUTTON.ToString
+          Case Constants.GRID_VIEWCLIENTPRICEBUTTON
             If row.Value(Fields.Grid_Columns.ClientID) Is Nothing Then Exit Sub
 
             ' The price screen is opened from the system date as FromDate, which limits it to the
@@ -232,7 +232,7 @@ Namespace ClientPriceReview_FullList.List
         _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientPriceReview_FullList\ClientPriceReview_FullList.List\BusinessLogic.vb", System.Reflection.MethodInfo.GetCurrentMethod.Name)
 
       Finally
-        If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 
@@ -262,7 +262,7 @@ Namespace ClientPriceReview_FullList.List
         _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientPriceReview_FullList\ClientPriceReview_FullList.List\BusinessLogic.vb", System.Reflection.MethodInfo.GetCurrentMethod.Name)
 
       Finally
-        If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 
@@ -292,7 +292,7 @@ Namespace ClientPriceReview_FullList.List
         _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientPriceReview_FullList\ClientPriceReview_FullList.List\BusinessLogic.vb", System.Reflection.MethodInfo.GetCurrentMethod.Name)
 
       Finally
-        If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 
@@ -322,7 +322,7 @@ Namespace ClientPriceReview_FullList.List
         _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientPriceReview_FullList\ClientPriceReview_FullList.List\BusinessLogic.vb", System.Reflection.MethodInfo.GetCurrentMethod.Name)
 
       Finally
-        If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 
@@ -352,7 +352,7 @@ Namespace ClientPriceReview_FullList.List
         _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientPriceReview_FullList\ClientPriceReview_FullList.List\BusinessLogic.vb", System.Reflection.MethodInfo.GetCurrentMethod.Name)
 
       Finally
-        If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 
@@ -382,7 +382,7 @@ Namespace ClientPriceReview_FullList.List
         _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientPriceReview_FullList\ClientPriceReview_FullList.List\BusinessLogic.vb", System.Reflection.MethodInfo.GetCurrentMethod.Name)
 
       Finally
-        If _cfg.IsAbortAndClose Then Main.MainForm.ScreenCriticalError(_cfg)
+        If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
     End Sub
 

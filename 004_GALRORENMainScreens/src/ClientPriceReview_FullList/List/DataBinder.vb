@@ -25,7 +25,7 @@ Namespace ClientPriceReview_FullList.List
             .ClientIDFilterComboBox.SelectedValue,
             .FilterClientPriceReviewStatusIDFilterComboBox.SelectedValue)
 
-          If Not Grid_DATA.CacheItem.Success Then Throw New ScreenDataException(Grid_DATA.CacheItem)
+          If Not Grid_DATA.CacheItem.Success Then Throw New Common.Structures.ScreenDataException(Grid_DATA.CacheItem)
           .Grid.ControlPermissions.RuntimePermissionType = Security.PermissionType.Read
 
           Dim results_data As DataTable = Grid_DATA.CacheItem.Data
@@ -86,7 +86,7 @@ Namespace ClientPriceReview_FullList.List
 
           .Grid.RefreshGrid(results_data, Nothing)
           .Grid.ControlPermissions.ApplyPermissionType()
-        Catch ex As ScreenDataException
+        Catch ex As Common.Structures.ScreenDataException
           _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, Nothing) : Exit Sub
         Catch ex As Exception
           _cfg.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing) : Exit Sub
@@ -115,12 +115,12 @@ Namespace ClientPriceReview_FullList.List
         End If
 
         FILTER_PANEL_DATA.ClientID_CACHEITEM = Common.Helpers.APSV.DataLayer.Client_SimpleList.Get(Nothing, False, False, False, False, False, False, False, True, Nothing)
-        If Not FILTER_PANEL_DATA.ClientID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.ClientID_CACHEITEM)
+        If Not FILTER_PANEL_DATA.ClientID_CACHEITEM.Success Then Throw New Common.Structures.ScreenDataException(FILTER_PANEL_DATA.ClientID_CACHEITEM)
         .ClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ClientID_CACHEITEM.Data,
                                            Common.DAL.Silos.Client_SimpleList.Fields.CLIENTID,
                                            Common.DAL.Silos.Client_SimpleList.Fields.CLIENTNAME)
         FILTER_PANEL_DATA.FilterClientPriceReviewStatusID_CACHEITEM = Common.Helpers.APSV.DataLayer.ClientPriceReviewStatus.Get
-        If Not FILTER_PANEL_DATA.FilterClientPriceReviewStatusID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.FilterClientPriceReviewStatusID_CACHEITEM)
+        If Not FILTER_PANEL_DATA.FilterClientPriceReviewStatusID_CACHEITEM.Success Then Throw New Common.Structures.ScreenDataException(FILTER_PANEL_DATA.FilterClientPriceReviewStatusID_CACHEITEM)
         .FilterClientPriceReviewStatusIDFilterComboBox.Initialize(FILTER_PANEL_DATA.FilterClientPriceReviewStatusID_CACHEITEM.Data,
                                                                  Common.DAL.Silos.ClientPriceReviewStatus.Fields.CLIENTPRICEREVIEWSTATUSID,
                                                                  Common.DAL.Silos.ClientPriceReviewStatus.Fields.CLIENTPRICEREVIEWSTATUSNAME)

@@ -816,7 +816,7 @@ Namespace SalesOrderLine_CheckInPhoto.Editor
                 ' the State constructor, or flags swap without a compile error.
                 Return New State(
                 Not .SalesOrderLineID.HasValue,
-                Not GeneralHelpers.ExactMatch(.AssetStatusID, AssetStatusHelper.AssetStatus.NotCheckedInPhotoReq),
+                Not GeneralHelpers.ExactMatch(.AssetStatusID, CInt(DAL.Constants.Enums.AssetStatus.CheckedInPhotoReq)),
                 .SalesOrderLineID.HasValue,
                 Not .FileRefID.HasValue,
                 Not .SalesOrderLineID.HasValue,

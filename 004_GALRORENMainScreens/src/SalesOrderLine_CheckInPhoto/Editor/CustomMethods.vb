@@ -64,7 +64,7 @@ Public Class CustomMethods
           End If
 
           ' The selector result is narrowed to the chosen AssetID and must leave exactly one row.
-          assetData = assetResults.Data.Filter(DAL.Silos.Asset_SimpleSearch.Fields.ASSETID, CType(.AssetID, Object))
+          assetData = GeneralHelpers.Filter(assetResults.Data, DAL.Silos.Asset_SimpleSearch.Fields.ASSETID, CType(.AssetID, Object))
           If assetData.IsSingleRow Then
           Else
             Return New Structures.CustomMethodSingleRowDataError(assetResults)
@@ -201,13 +201,10 @@ Public Class CustomMethods
         ' Execute the StoredProc to generate/update Stock Cage in StockLocation table
         Dim addStockCageSP As DAL.Framework.ProcResult = DataLayer.StockLocation_GenerateStockCage.Execute(
                                                                     AssetID:=.AssetID,
-                                                                    StockCageStockLocationID:=Nothing,
-                                                                    StockCageStockLocationName:=Nothing,
-                                                                    IsInternal:=Nothing,
                                                                     HasCheckInPhoto:=.HasCheckInPhotoCheckBox.IsChecked.Value,
                                                                     LayerCount:=.LayerCountTextBox.Value,
                                                                     LocationID:=.LocationID,
-                                                                    ParentStockLocationFullName:=.SuggestedParentStockLocationFullNameTextBox.Value)
+                                                                    ParentStockLocationName:=.SuggestedParentStockLocationFullNameTextBox.Value)
 
         ' Get the new or existing suggested Stock Cage after adding
         ' MUST be performed before the next execution or an error will result
