@@ -88,6 +88,7 @@ Namespace Constants
         LostFocus = ControlLeave
         AutoPost = ValueChanged
         CascadeFromForeignControls = ValueChanged
+        ChangeFocus = ValueChanged
         Change = ValueChanged
         Changed = ValueChanged
         ChangingKey = ValueChanged

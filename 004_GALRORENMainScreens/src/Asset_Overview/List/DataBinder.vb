@@ -169,7 +169,7 @@ Namespace Asset_Overview.List
                 Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.LocationID_CACHEITEM, False, False)
             End If
             fields.LocationIDFilterComboBox.Initialize(
-                        cacheItem:=FILTER_PANEL_DATA.LocationID_CACHEITEM.Data,
+                        data:=FILTER_PANEL_DATA.LocationID_CACHEITEM.Data,
                         valueMember:=Silos.Location.Fields.LOCATIONID,
                         displayMember:=Silos.Location.Fields.LOCATIONNAME)
             If Not _cfg.IsInitialised Then
@@ -185,7 +185,7 @@ Namespace Asset_Overview.List
                 Throw New Structures.ScreenDataException(FILTER_PANEL_DATA.ManufactureYear_CACHEITEM, False, False)
             End If
             fields.ManufactureYearFilterComboBox.Initialize(
-                        cacheItem:=FILTER_PANEL_DATA.ManufactureYear_CACHEITEM.Data,
+                        data:=FILTER_PANEL_DATA.ManufactureYear_CACHEITEM.Data,
                         valueMember:=Silos.ManufactureYear.Fields.MANUFACTUREYEAR,
                         displayMember:=Silos.ManufactureYear.Fields.MANUFACTUREYEARTEXT)
 

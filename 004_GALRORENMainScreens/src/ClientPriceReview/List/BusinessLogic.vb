@@ -41,7 +41,7 @@ Public Class BusinessLogic
                 ElseIf (e.KeyCode = Windows.Forms.Keys.F4) Then
                     ' A filter panel column width of zero means the panel is collapsed, so F4
                     ' offers the expand button. Otherwise it offers the collapse button.
-                    If RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0.0.ToSng() Then
+                    If RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0.0F Then
                         .Fields.FilterPanelExpandButton.Highlight()
                     Else
                         .Fields.FilterPanelCollapseButton.Highlight()

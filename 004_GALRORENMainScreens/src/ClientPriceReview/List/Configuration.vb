@@ -83,12 +83,12 @@ Public Class Configuration
         ' Reinitialise the status / error variables
         Me.ClearAbortAndClose()
 
-        ScreenName = DRGMENU.CLIENTPRICEREVIEWLIST.SCREENNAME
-        ScreenTitle = DRGMENU.CLIENTPRICEREVIEWLIST.SCREENTITLE
+        ScreenName = "ClientPriceReview.List"
+        ScreenTitle = "Price Review History"
 
         ' Return Access Denied Screen if user does not have permission
-        If WFSV.CurrentUser.SecurityContext.GetPermissionType(PERMISSION.Group.CLIENTPRICEREVIEW) = RalnoRo.WinForms.Security.PermissionType.AccessDenied Then
-            AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", PERMISSION.Group.CLIENTPRICEREVIEW), "You do not have permission to access to this screen", NameOf(Initialise))
+        If WFSV.CurrentUser.SecurityContext.GetPermissionType(GALROREN.Common.DAL.Constants.SecurityGroup.CLIENT_PRICE_REVIEW) = RalnoRo.WinForms.Security.PermissionType.AccessDenied Then
+            AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", GALROREN.Common.DAL.Constants.SecurityGroup.CLIENT_PRICE_REVIEW), "You do not have permission to access to this screen", NameOf(Initialise))
             ' Leaving here means none of the helper classes are created and Fields stays Nothing.
             Exit Sub
         End If

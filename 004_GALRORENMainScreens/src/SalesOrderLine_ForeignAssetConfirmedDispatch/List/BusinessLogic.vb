@@ -79,7 +79,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
         Public Sub Grid_ButtonClick(ByVal sender As Object, buttonName As String, ByVal row As RalnoRo.WinForms.Controls.Grids.GridRow)
             With _cfg.Fields
                 Select Case buttonName
-                    Case .Grid_Columns.VIEW_DISPATCH_ORDER_BUTTON.Name
+                    Case GRID_VIEWDISPATCHORDERBUTTON
                         ' Rows without an originator client open nothing. The dispatch order list
                         ' opens filtered to this consignment client, with the originator as the
                         ' dispatch-to client and status Confirmed.
@@ -90,7 +90,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
                                                         .FilterDispatchOrderStatusID = CType(Common.Enums.DispatchOrderStatus.Confirmed, Integer)}, False)
                         End If
 
-                    Case .Grid_Columns.VIEWSALESORDERLINE_BATCHDESTRUCTIONAPPROVALButton.Name
+                    Case GRID_VIEWSALESORDERLINE_BATCHDESTRUCTIONAPPROVALBUTTON
                         If Not (row.Value(.Grid_Columns.OriginatorClientID) Is Nothing) Then
                             ' The destruction approval date defaults to the system date, and asset
                             ' matching is set to Source.

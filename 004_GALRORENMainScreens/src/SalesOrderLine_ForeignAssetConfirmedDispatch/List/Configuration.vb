@@ -61,8 +61,8 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
 
             ' Users denied the Foreign_Asset_Handling group get Access Denied, and no screen parts
             ' are built.
-            If Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType(Common.Enums.SecurityGroup.Foreign_Asset_Handling) = Security.PermissionType.Denied Then
-                AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", Common.Enums.SecurityGroup.Foreign_Asset_Handling))
+            If Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType(GALROREN.Common.DAL.Constants.SecurityGroup.FOREIGN_ASSET_HANDLING) = Security.PermissionType.Denied Then
+                AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", GALROREN.Common.DAL.Constants.SecurityGroup.FOREIGN_ASSET_HANDLING))
                 Return
             End If
 
