@@ -74,11 +74,17 @@ Namespace Layout.Tabs
             For Each x In later
                 x.Window.Hide()
             Next
-            TabDock.AddDocument(t.Window)
-            For Each x In later
-                TabDock.AddDocument(x.Window)
-            Next
-            If selected IsNot Nothing Then TabDock.ActivateWindow(selected)
+            ' Showing a tab is not the user changing tabs: no TabChanged while the windows are added.
+            _isSelecting = True
+            Try
+                TabDock.AddDocument(t.Window)
+                For Each x In later
+                    TabDock.AddDocument(x.Window)
+                Next
+                If selected IsNot Nothing Then TabDock.ActivateWindow(selected)
+            Finally
+                _isSelecting = False
+            End Try
         End Sub
 
         Friend Sub HideTab(t As Tab)

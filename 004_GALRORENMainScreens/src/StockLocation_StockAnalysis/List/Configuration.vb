@@ -361,7 +361,7 @@ Namespace StockLocation_StockAnalysis.List
 		Public Sub New(ByVal HasInvalidGrid As Boolean)
 			' Resets the whole structure before assigning, so the read-only backing field can be
 			' set inside the constructor.
-			Me = New State
+			Me.New()
 			_HasInvalidGrid = HasInvalidGrid
 		End Sub
 	End Structure
