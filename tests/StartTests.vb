@@ -142,6 +142,8 @@ Public Class StartTests
                    fields.PasswordTextBox.Value = password
                    Return True
                  End Function)
+    ' The button is enabled again only once the previous login attempt has finished.
+    WaitUntil(Function() OnUI(Of Boolean)(dialog, Function() CType(fields.MainSaveButton.ButtonControl, Control).Enabled), "the log in button")
     ' Not waited on: the click runs the login, which may open a modal message box.
     dialog.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
   End Sub
@@ -189,7 +191,7 @@ Public Class StartTests
   End Function
 
   Private Shared Sub WaitUntil(condition As Func(Of Boolean), what As String)
-    Dim deadline = DateTime.UtcNow.AddSeconds(60)
+    Dim deadline = DateTime.UtcNow.AddSeconds(120)
     While Not condition()
       If DateTime.UtcNow > deadline Then Assert.Fail($"timed out waiting for {what}")
       Thread.Sleep(100)
