@@ -88,14 +88,7 @@ Namespace Global.GALROREN.Common.Helpers.FileManagementHelper
     End Function
 
     Public Function FtpFileExists(remotePath As String) As Boolean
-      Try
-        Using response = CType(Request(remotePath, WebRequestMethods.Ftp.GetFileSize).GetResponse(), FtpWebResponse)
-          Return True
-        End Using
-      Catch ex As Exception
-        LastErrorMessage = ex.Message
-        Return False
-      End Try
+      Return Run(remotePath, WebRequestMethods.Ftp.GetFileSize)
     End Function
 
     Public Function FtpRename(remotePath As String, newName As String) As Boolean
