@@ -67,7 +67,7 @@ Namespace ConveyorTestHarness.Details
         Friend Function LoginReset(ByVal sender As Object, ByVal e As EventArgs) As ICustomMethodResult
 
             With _cfg.Fields
-                If .LoginResponseTextBox.ReadOnlyBackColor <> TrafficLightHelper.TrafficLightBGColour(TrafficLightEnum.Red) Then
+                If .LoginResponseTextBox.ReadOnlyBackColor <> TrafficLightHelper.TrafficLightBGColour(DAL.Constants.Enums.TrafficLight.Red) Then
                     .UsernameTextBox.Value = Nothing
                     .PasswordTextBox.Value = Nothing
                 End If
@@ -75,8 +75,8 @@ Namespace ConveyorTestHarness.Details
                 .UsernameTextBox.ControlPermissions.ModalPermissionType = PermissionType.Enabled
                 .PasswordTextBox.ControlPermissions.ModalPermissionType = PermissionType.Enabled
                 .Login_PostButton.ControlPermissions.ModalPermissionType = PermissionType.Enabled
-                .LoginResponseTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(TrafficLightEnum.Blue)
-                .LoginResponseTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(TrafficLightEnum.Blue)
+                .LoginResponseTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(DAL.Constants.Enums.TrafficLight.Blue)
+                .LoginResponseTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(DAL.Constants.Enums.TrafficLight.Blue)
                 .LoginResponseTextBox.ControlPermissions.ApplyPermissionType()
                 .Login_ClearButton.ResetCaption()
             End With
@@ -87,8 +87,8 @@ Namespace ConveyorTestHarness.Details
 
             With _cfg.Fields
                 .ConveyorModeResponseTextBox.Value = Nothing
-                .ConveyorModeResponseTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(TrafficLightEnum.Blue)
-                .ConveyorModeResponseTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(TrafficLightEnum.Blue)
+                .ConveyorModeResponseTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(DAL.Constants.Enums.TrafficLight.Blue)
+                .ConveyorModeResponseTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(DAL.Constants.Enums.TrafficLight.Blue)
                 .ConveyorModeResponseTextBox.ControlPermissions.ApplyPermissionType()
             End With
             Return New CustomMethodSuccess
@@ -97,7 +97,7 @@ Namespace ConveyorTestHarness.Details
         Friend Function AssetCheckInReset(ByVal sender As Object, ByVal e As EventArgs) As ICustomMethodResult
 
             With _cfg.Fields
-                If .AssetCheckInResponseTextBox.ReadOnlyBackColor <> TrafficLightHelper.TrafficLightBGColour(TrafficLightEnum.Red) Then
+                If .AssetCheckInResponseTextBox.ReadOnlyBackColor <> TrafficLightHelper.TrafficLightBGColour(DAL.Constants.Enums.TrafficLight.Red) Then
                     .AssetSerialNoTextBox.Value = Nothing
                     .AssetModelTextBox.Value = Nothing
                     .BadgeTextBox.Value = Nothing
@@ -122,8 +122,8 @@ Namespace ConveyorTestHarness.Details
                 .HasAttachedAssetCheckBox.ControlPermissions.ModalPermissionType = PermissionType.Enabled
                 .AssetCheckInResponseTextBox.ControlPermissions.ModalPermissionType = PermissionType.Enabled
                 .AssetCheckIn_PostButton.ControlPermissions.ModalPermissionType = PermissionType.Enabled
-                .AssetCheckInResponseTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(TrafficLightEnum.Blue)
-                .AssetCheckInResponseTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(TrafficLightEnum.Blue)
+                .AssetCheckInResponseTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(DAL.Constants.Enums.TrafficLight.Blue)
+                .AssetCheckInResponseTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(DAL.Constants.Enums.TrafficLight.Blue)
                 .AssetCheckInResponseTextBox.ControlPermissions.ApplyPermissionType()
                 .AssetCheckIn_ClearButton.ResetCaption()
             End With
@@ -133,7 +133,7 @@ Namespace ConveyorTestHarness.Details
         Friend Function ReSortReset(ByVal sender As Object, ByVal e As EventArgs) As ICustomMethodResult
 
             With _cfg.Fields
-                If .ReSortResponseTextBox.ReadOnlyBackColor <> TrafficLightHelper.TrafficLightBGColour(TrafficLightEnum.Red) Then
+                If .ReSortResponseTextBox.ReadOnlyBackColor <> TrafficLightHelper.TrafficLightBGColour(DAL.Constants.Enums.TrafficLight.Red) Then
                     .ReSortAssetSerialNoTextBox.Value = Nothing
                 End If
                 .ReSortUniqueIdentifierTextBox.Value = System.Guid.NewGuid.ToString
@@ -141,8 +141,8 @@ Namespace ConveyorTestHarness.Details
                 .ReSortUniqueIdentifierTextBox.ControlPermissions.ModalPermissionType = PermissionType.Enabled
                 .ReSortAssetSerialNoTextBox.ControlPermissions.ModalPermissionType = PermissionType.Enabled
                 .ConveyorLane_ByAssetSerialNo_PostButton.ControlPermissions.ModalPermissionType = PermissionType.Enabled
-                .ReSortResponseTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(TrafficLightEnum.Blue)
-                .ReSortResponseTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(TrafficLightEnum.Blue)
+                .ReSortResponseTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(DAL.Constants.Enums.TrafficLight.Blue)
+                .ReSortResponseTextBox.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(DAL.Constants.Enums.TrafficLight.Blue)
                 .ReSortResponseTextBox.ControlPermissions.ApplyPermissionType()
                 .ConveyorLane_ByAssetSerialNo_ClearButton.ResetCaption()
             End With
@@ -201,10 +201,10 @@ Namespace ConveyorTestHarness.Details
                                         ByVal apiResult As WebServiceHelper.WebServiceResult) As ICustomMethodResult
 
             With _cfg.Fields
-                Dim status As TrafficLightEnum = TrafficLightEnum.Green
+                Dim status As DAL.Constants.Enums.TrafficLight = DAL.Constants.Enums.TrafficLight.Green
 
                 If apiResult.IsCriticalError Then
-                    status = TrafficLightEnum.Red
+                    status = DAL.Constants.Enums.TrafficLight.Red
                     responseControl.Value = $"Http Error: {apiResult.CriticalErrorMessage}"
                 Else
                     Dim isLoginResponse As Boolean = (responseControl.Name = .LoginResponseTextBox.Name)
@@ -215,30 +215,30 @@ Namespace ConveyorTestHarness.Details
 
                     Dim isError As Boolean = IsErrorResult(apiResult.Json)
                     If isError Then
-                        status = TrafficLightEnum.Red
+                        status = DAL.Constants.Enums.TrafficLight.Red
                     Else
                         If isLoginResponse Then
                             Dim jhResult As JobHelperResult = ValidateLoginModel(apiResult.Json)
                             If jhResult.IsCriticalError Then
-                                status = TrafficLightEnum.Red
+                                status = DAL.Constants.Enums.TrafficLight.Red
                                 RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(jhResult.CriticalErrorMessage, False)
                             End If
                         ElseIf isConveyorModeResponse Then
                             Dim jhResult As JobHelperResult = ValidateConveyorModeModel(apiResult.Json)
                             If jhResult.IsCriticalError Then
-                                status = TrafficLightEnum.Red
+                                status = DAL.Constants.Enums.TrafficLight.Red
                                 RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(jhResult.CriticalErrorMessage, False)
                             End If
                         Else
                             Dim jhResult As JobHelperResult = ValidateConveyorResult(requestUniqueIdentifier, apiResult.Json)
                             If jhResult.IsCriticalError Then
-                                status = TrafficLightEnum.Red
+                                status = DAL.Constants.Enums.TrafficLight.Red
                                 RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(jhResult.CriticalErrorMessage, False)
                             Else
                                 If Not apiResult.Json.Contains("""errorMessage"":null") Then
-                                    status = TrafficLightEnum.Red
+                                    status = DAL.Constants.Enums.TrafficLight.Red
                                 ElseIf Not apiResult.Json.Contains("""warningMessage"":null") Then
-                                    status = TrafficLightEnum.Yellow
+                                    status = DAL.Constants.Enums.TrafficLight.Yellow
                                 End If
                             End If
                         End If
@@ -247,7 +247,7 @@ Namespace ConveyorTestHarness.Details
                     responseControl.Value = $"Request:{vbNewLine}{vbNewLine}{apiResult.RequestUri}{vbNewLine}{vbNewLine}{vbNewLine}Response:{vbNewLine}{vbNewLine}Http Status Code: {CType(apiResult.HttpStatusCode, Integer)} ({apiResult.HttpStatusCode}){vbNewLine}{vbNewLine}{FormatJson(apiResult.Json)}"
 
                     ' Set permissions
-                    Dim isReady As Boolean = (status = TrafficLightEnum.Green)
+                    Dim isReady As Boolean = (status = DAL.Constants.Enums.TrafficLight.Green)
 
                     If isLoginResponse Then
                         .UsernameTextBox.ControlPermissions.ModalPermissionType = PermissionType.ReadOnly
@@ -280,7 +280,7 @@ Namespace ConveyorTestHarness.Details
                 responseControl.ReadOnlyBackColor = TrafficLightHelper.TrafficLightBGColour(status)
                 responseControl.ControlPermissions.ApplyPermissionType()
 
-                If status = TrafficLightEnum.Red Then
+                If status = DAL.Constants.Enums.TrafficLight.Red Then
                     Return New CustomMethodCancel
                 Else
                     Return New CustomMethodSuccess
@@ -344,7 +344,7 @@ Namespace ConveyorTestHarness.Details
                     ' Store authorisation (key)
                     _authorizationKey = loginModel.Authorisation
 
-                    Return New JobHelperResult(Nothing, Nothing, False, Nothing, Nothing)
+                    Return New JobHelperResult(criticalErrorMessage:=Nothing, Nothing, False, Nothing, Nothing)
 
                 Catch ex As Exception
                     Return New JobHelperResult(ex, $"{preMessage} validating the Login response", Nothing)
@@ -376,7 +376,7 @@ Namespace ConveyorTestHarness.Details
                             Nothing, False, Nothing, messagePrefix)
                     End If
 
-                    Return New JobHelperResult(Nothing, Nothing, False, Nothing, Nothing)
+                    Return New JobHelperResult(criticalErrorMessage:=Nothing, Nothing, False, Nothing, Nothing)
 
                 Catch ex As Exception
                     Return New JobHelperResult(ex, $"{preMessage} validating the Conveyor Mode response", Nothing)
@@ -427,7 +427,7 @@ Namespace ConveyorTestHarness.Details
                         Nothing, False, Nothing, messagePrefix)
                     End If
 
-                    Return New JobHelperResult(Nothing, Nothing, False, Nothing, Nothing)
+                    Return New JobHelperResult(criticalErrorMessage:=Nothing, Nothing, False, Nothing, Nothing)
 
                 Catch ex As Exception
                     Return New JobHelperResult(ex, errorMessage, Nothing)
