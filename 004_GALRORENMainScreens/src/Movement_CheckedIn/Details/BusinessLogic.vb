@@ -29,18 +29,14 @@ Namespace Movement_CheckedIn.Details
 
 #Region "Button Clicks"
         ''' <summary>
-        ''' Passes the CheckedInMovementID captured by the last RefreshState, then refreshes the
+        ''' Opens a new work requirement (the editor asks for the serial number), then refreshes the
         ''' screen.
         ''' </summary>
         Public Sub ADDSALESORDERLINE_WORKREQBUTTON_Click(sender As Object, e As EventArgs)
             With _cfg.Fields
 
                 App.MainForm.OpenDialog(GetType(Screens.SalesOrderLine_WorkReq.Editor.Configuration),
-                                                New Screens.SalesOrderLine_WorkReq.Editor.SpawnParameters() With
-                                            {
-                                            .OpenMode = Crud.Create,
-                                            .CheckedInMovementID = _currentState.CheckedInMovementID
-                                            }
+                                                New Screens.SalesOrderLine_WorkReq.Editor.SpawnParameters()
                                     )
 
                 _cfg.Refresh()
@@ -134,19 +130,19 @@ Namespace Movement_CheckedIn.Details
         Public Sub Grid_ButtonClick(sender As Object, buttonName As String, row As GridRow)
             With _cfg.Fields
                 Select Case buttonName
-                    Case .Grid.Columns.EDITASSETBUTTON.Name
+                    Case GRID_EDITASSETBUTTON
                         ' Rows with no MovementID ignore the button click. The same guard applies
                         ' to the asset, sales order and stock cage buttons.
-                        If row.Value(.Grid.Columns.MovementID) IsNot Nothing Then
-                            App.MainForm.OpenScreen(GetType(Screens.Asset.Details.Configuration), New Screens.Asset.Details.SpawnParameters() With {.AssetID = row.Value(.Grid.Columns.AssetID)})
+                        If row.Value(Fields.Grid_Columns.MovementID) IsNot Nothing Then
+                            App.MainForm.OpenScreen(GetType(Screens.Asset.Details.Configuration), New Screens.Asset.Details.SpawnParameters() With {.AssetID = row.Value(Fields.Grid_Columns.AssetID)})
                         End If
-                    Case .Grid.Columns.EDITSALESORDERBUTTON.Name
-                        If row.Value(.Grid.Columns.MovementID) IsNot Nothing Then
-                            App.MainForm.OpenScreen(GetType(Screens.SalesOrder.Details.Configuration), New Screens.SalesOrder.Details.SpawnParameters() With {.SalesOrderID = row.Value(.Grid.Columns.SalesOrderID)})
+                    Case GRID_EDITSALESORDERBUTTON
+                        If row.Value(Fields.Grid_Columns.MovementID) IsNot Nothing Then
+                            App.MainForm.OpenScreen(GetType(Screens.SalesOrder.Details.Configuration), New Screens.SalesOrder.Details.SpawnParameters() With {.SalesOrderID = row.Value(Fields.Grid_Columns.SalesOrderID)})
                         End If
-                    Case .Grid.Columns.EDITSTOCKLOCATION_STOCKCAGEBUTTON.Name
-                        If row.Value(.Grid.Columns.MovementID) IsNot Nothing Then
-                            App.MainForm.OpenScreen(GetType(Screens.StockLocation_StockCage.Details.Configuration), New Screens.StockLocation_StockCage.Details.SpawnParameters() With {.StockLocationID = row.Value(.Grid.Columns.StockCageStockLocationID)})
+                    Case GRID_EDITSTOCKLOCATION_STOCKCAGEBUTTON
+                        If row.Value(Fields.Grid_Columns.MovementID) IsNot Nothing Then
+                            App.MainForm.OpenScreen(GetType(Screens.StockLocation_StockCage.Details.Configuration), New Screens.StockLocation_StockCage.Details.SpawnParameters() With {.StockLocationID = row.Value(Fields.Grid_Columns.StockCageStockLocationID)})
                         End If
 
                 End Select
@@ -232,7 +228,7 @@ Namespace Movement_CheckedIn.Details
                     ' does not hide the content panel.
                     If _cfg.IsInitialised Then
                         _cfg.IsFilterButtonClicked = False
-                        _cfg.SetContentPanelVisibility()
+                        _cfg.SetContentPanelVisibility(False)
                     End If
 
                     RefreshState()
@@ -262,7 +258,7 @@ Namespace Movement_CheckedIn.Details
                     Grid_DATA.CacheItem = Nothing
                     If _cfg.IsInitialised Then
                         _cfg.IsFilterButtonClicked = False
-                        _cfg.SetContentPanelVisibility()
+                        _cfg.SetContentPanelVisibility(False)
                     End If
 
                     RefreshState()
