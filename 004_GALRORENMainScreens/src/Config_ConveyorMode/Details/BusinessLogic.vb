@@ -299,12 +299,10 @@ Namespace Config_ConveyorMode.Details
           End With
 
           'Check if the grid column(s) exist in the current grid. If they exist, reset their state
-          With Fields.ConveyorLaneGrid_Columns
-            .IsForeignAssetOrUnknown.ControlPermissions.ResetState()
-            .IsQuarantineOrStorage.ControlPermissions.ResetState()
-            .IsDisposal.ControlPermissions.ResetState()
-            .IsTriageRefubishment.ControlPermissions.ResetState()
-          End With
+          Fields.ConveyorLaneGrid_Columns.IsForeignAssetOrUnknown.ControlPermissions.ResetState()
+          Fields.ConveyorLaneGrid_Columns.IsQuarantineOrStorage.ControlPermissions.ResetState()
+          Fields.ConveyorLaneGrid_Columns.IsDisposal.ControlPermissions.ResetState()
+          Fields.ConveyorLaneGrid_Columns.IsTriageRefubishment.ControlPermissions.ResetState()
 
           If s.IsTHN Then Fields.ConveyorLaneGrid_Columns.IsForeignAssetOrUnknown.ControlPermissions.StatePermissionType = PermissionType.Hidden
           If s.IsTHN Then Fields.ConveyorLaneGrid_Columns.IsQuarantineOrStorage.ControlPermissions.StatePermissionType = PermissionType.Hidden

@@ -294,7 +294,7 @@ Public Class Configuration
           If IsAbortAndClose Then Return
 
           ' Set Control Permissions
-          _businessLogic.ConveyorOutput_RefreshControlPermissions()
+          _businessLogic.ConveyorOutput_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
           ' Set Tab Initialised for Refresh
           Me.ConveyorOutputTab_IsInitialised = True
@@ -308,7 +308,7 @@ Public Class Configuration
           ' Return if Abort and Close during Grid Refresh
           If IsAbortAndClose Then Return
             ' Set Control Permissions
-            _businessLogic.ConveyorLaneOwnerClient_RefreshControlPermissions()
+            _businessLogic.ConveyorLaneOwnerClient_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Screen)
 
       End Select
 
