@@ -8901,14 +8901,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearLastRepatAssetDecisionByUID', NULL, NULL);
 END $$;
 
--- Silos/SalesOrderLine_Commit
-CREATE FUNCTION dbo."usp_processsalesorderline_commit"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_Commit', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_ConveyorList
 CREATE TYPE dbo."usp_getsalesorderline_conveyorlist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "servicecontractname" text, "trafficlightid" integer, "salesorderlineid" integer, "deliverypalletstocklocationname" text, "checkedindatetime" timestamp, "assetid" integer, "conveyorstocklocationname" text, "modelgroupname" text, "compositeownerclientname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_conveyorlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)
@@ -9482,28 +9474,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" LAN
            t."hasactiveforeignassetrecipient"
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_InvalidImport
-CREATE TYPE dbo."usp_getsalesorderline_invalidimport_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "importorderlineid" integer, "manufacturername" text, "manufactureyear" integer, "rowno" integer, "salesorderid" integer, "errormessage" text, "servicecontractname" text, "shorterrormessage" text, "clientpalletref" text, "suggestedownerclientname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_invalidimport"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."importorderlineid",
-           t."manufacturername",
-           t."manufactureyear",
-           t."rowno",
-           t."salesorderid",
-           t."errormessage",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."shorterrormessage",
-           t."clientpalletref",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -11068,26 +11038,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UpdateServiceContract', NULL, '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@NewServiceContractID=' || coalesce($2::text, 'NULL') || ', ' || '@NewServiceContractIsActive=' || coalesce($3::text, 'NULL') || ', ' || '@NewServiceContractName=' || coalesce($4::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($5::text, 'NULL') || ', ' || '@IsCopyAllServiceItem=' || coalesce($6::text, 'NULL') || ', ' || '@IsIgnoreCopyAllServiceItemValidation=' || coalesce($7::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrderLine_ValidImport
-CREATE TYPE dbo."usp_getsalesorderline_validimport_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "importorderlineid" integer, "manufacturername" text, "manufactureyear" integer, "rowno" integer, "salesorderid" integer, "servicecontractname" text, "clientpalletref" text, "suggestedownerclientname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_validimport"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."importorderlineid",
-           t."manufacturername",
-           t."manufactureyear",
-           t."rowno",
-           t."salesorderid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."clientpalletref",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_Validate
 CREATE TYPE dbo."usp_getsalesorderline_validate_row" AS ("assetserialno" text, "recordstatus" text, "isuservisible" boolean);
 CREATE FUNCTION dbo."usp_getsalesorderline_validate"("isuservisible" boolean DEFAULT NULL)
@@ -11155,32 +11105,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderLineImport
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/SalesOrderLineImport_Delete
-CREATE FUNCTION dbo."usp_processsalesorderlineimport_delete"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesorderlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineImport_Delete', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLineImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processsalesorderlineimport_deleteinvalid"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesorderlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineImport_DeleteInvalid', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLineImport_Validate
-CREATE FUNCTION dbo."usp_processsalesorderlineimport_validate"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineImport_Validate', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderLoad
