@@ -1974,44 +1974,6 @@ RETURNS SETOF dbo."usp_getclient_dispatchtoclientbydispatchloadid_row" LANGUAGE 
     ORDER BY t."clientid"
 $$;
 
--- Silos/Client_ImportCount
-CREATE TYPE dbo."usp_getclient_importcount_row" AS ("clientassetimport_torvino_invalidcount" integer, "clientassetimport_torvino_validcount" integer, "clientid" integer, "clientname" text, "clientsimimeiimport_invalidcount" integer, "clientsimimeiimport_validcount" integer, "foreignassetactionimport_invalidcount" integer, "foreignassetactionimport_validcount" integer, "hasclientassetimport_torvino_invalidimport" boolean, "hasclientassetimport_torvino_validimport" boolean, "hasclientsimimeiimport" boolean, "hasclientsimimeiimport_invalidimport" boolean, "hasclientsimimeiimport_validimport" boolean, "hasforeignassetactionimport_invalidimport" boolean, "hasforeignassetactionimport_validimport" boolean, "hasnoclientassetimport_torvino" boolean, "hasnoclientsimimeiimport" boolean, "hasnoforeignassetactionimport" boolean, "hasnoundorepatassetactionimport" boolean, "hasundorepatassetactionimport_invalidimport" boolean, "hasundorepatassetactionimport_validimport" boolean, "undorepatassetactionimport_invalidcount" integer, "undorepatassetactionimport_validcount" integer, "destructionapprovalimport_invalidcount" integer, "destructionapprovalimport_validcount" integer, "hasdestructionapprovalimport_invalidimport" boolean, "hasdestructionapprovalimport_validimport" boolean, "hasnodestructionapprovalimport" boolean, "hasdestructionapprovalimport" boolean);
-CREATE FUNCTION dbo."usp_getclient_importcount"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclient_importcount_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientassetimport_torvino_invalidcount",
-           t."clientassetimport_torvino_validcount",
-           t."clientid",
-           t."clientname",
-           t."clientsimimeiimport_invalidcount",
-           t."clientsimimeiimport_validcount",
-           t."foreignassetactionimport_invalidcount",
-           t."foreignassetactionimport_validcount",
-           t."hasclientassetimport_torvino_invalidimport",
-           t."hasclientassetimport_torvino_validimport",
-           t."hasclientsimimeiimport",
-           t."hasclientsimimeiimport_invalidimport",
-           t."hasclientsimimeiimport_validimport",
-           t."hasforeignassetactionimport_invalidimport",
-           t."hasforeignassetactionimport_validimport",
-           t."hasnoclientassetimport_torvino",
-           t."hasnoclientsimimeiimport",
-           t."hasnoforeignassetactionimport",
-           t."hasnoundorepatassetactionimport",
-           t."hasundorepatassetactionimport_invalidimport",
-           t."hasundorepatassetactionimport_validimport",
-           t."undorepatassetactionimport_invalidcount",
-           t."undorepatassetactionimport_validcount",
-           t."destructionapprovalimport_invalidcount",
-           t."destructionapprovalimport_validcount",
-           t."hasdestructionapprovalimport_invalidimport",
-           t."hasdestructionapprovalimport_validimport",
-           t."hasnodestructionapprovalimport",
-           t."hasdestructionapprovalimport"
-    FROM dbo."client" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."clientid"
-$$;
-
 -- Silos/Client_List
 CREATE TYPE dbo."usp_getclient_list_row" AS ("clientid" integer, "clientname" text, "clienttypeid" integer, "isactive" boolean, "keycontactname" text, "isinstaller" boolean, "isowner" boolean, "clientref" text, "hasactiveconfirmedservicecontract" boolean, "ismanufacturer" boolean, "isother" boolean, "trafficlightid" integer);
 CREATE FUNCTION dbo."usp_getclient_list"("clienttypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "isinstaller" boolean DEFAULT NULL, "isowner" boolean DEFAULT NULL, "hasactiveconfirmedservicecontract" boolean DEFAULT NULL, "ismanufacturer" boolean DEFAULT NULL, "isother" boolean DEFAULT NULL)
@@ -5014,71 +4976,9 @@ END $$;
 -- DestructionApprovalImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/DestructionApprovalImport_Delete
-CREATE FUNCTION dbo."usp_processdestructionapprovalimport_delete"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."destructionapprovalimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."consignmentclientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApprovalImport_Delete', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DestructionApprovalImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processdestructionapprovalimport_deleteinvalid"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."destructionapprovalimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."consignmentclientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApprovalImport_DeleteInvalid', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DestructionApprovalImport_Validate
-CREATE FUNCTION dbo."usp_processdestructionapprovalimport_validate"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApprovalImport_Validate', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- DestructionApproval
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/DestructionApproval_Commit
-CREATE FUNCTION dbo."usp_processdestructionapproval_commit"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApproval_Commit', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DestructionApproval_InvalidImport
-CREATE TYPE dbo."usp_getdestructionapproval_invalidimport_row" AS ("assetserialno" text, "consignmentclientid" integer, "destructionapprovalimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
-CREATE FUNCTION dbo."usp_getdestructionapproval_invalidimport"("consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdestructionapproval_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."consignmentclientid",
-           t."destructionapprovalimportid",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage"
-    FROM dbo."destructionapproval" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."destructionapprovalid"
-$$;
-
--- Silos/DestructionApproval_ValidImport
-CREATE TYPE dbo."usp_getdestructionapproval_validimport_row" AS ("assetserialno" text, "consignmentclientid" integer, "destructionapprovalimportid" integer, "rowno" integer);
-CREATE FUNCTION dbo."usp_getdestructionapproval_validimport"("consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdestructionapproval_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."consignmentclientid",
-           t."destructionapprovalimportid",
-           t."rowno"
-    FROM dbo."destructionapproval" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."destructionapprovalid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- DestructionCertificate
@@ -5163,39 +5063,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionCertificate_Generate', NULL, NULL);
-END $$;
-
--- Silos/DestructionCertificate_List
-CREATE TYPE dbo."usp_getdestructioncertificate_list_row" AS ("assetqty" integer, "assettypeid" integer, "assettypename" text, "certificatenotext" text, "consignmentclientid" integer, "consignmentclientname" text, "destroyeddate" date, "destructioncertificateid" integer, "weight" numeric, "signedtext" text, "trafficlightid" integer, "destructioncertificatestatusname" text, "destructioncertificatestatusid" integer, "salesorderno" integer);
-CREATE FUNCTION dbo."usp_getdestructioncertificate_list"("dbsearchtext" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "destroyeddatefrom" date DEFAULT NULL, "destroyeddateto" date DEFAULT NULL, "destructioncertificatestatusid" integer DEFAULT NULL, "salesorderno" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdestructioncertificate_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetqty",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."certificatenotext",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."destroyeddate",
-           t."destructioncertificateid",
-           t."weight",
-           t."signedtext",
-           t."trafficlightid",
-           (SELECT x."destructioncertificatestatusname" FROM dbo."destructioncertificatestatus" x WHERE x."destructioncertificatestatusid" = t."destructioncertificatestatusid"),
-           t."destructioncertificatestatusid",
-           t."salesorderno"
-    FROM dbo."destructioncertificate" t
-    WHERE ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."consignmentclientid" = $3)
-    ORDER BY t."destructioncertificateid"
-$$;
-
--- Silos/DestructionCertificate_Sign
-CREATE FUNCTION dbo."usp_processdestructioncertificate_sign"("assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "destructioncertificateid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."destructioncertificate" AS t SET "assettypeid" = coalesce($1, t."assettypeid"), "consignmentclientid" = coalesce($2, t."consignmentclientid") WHERE t."destructioncertificateid" = $4;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionCertificate_Sign', "usp_processdestructioncertificate_sign"."destructioncertificateid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($2::text, 'NULL') || ', ' || '@DBSearchText=' || coalesce($3::text, 'NULL') || ', ' || '@DestructionCertificateID=' || coalesce($4::text, 'NULL'));
 END $$;
 
 -- Silos/DestructionCertificate_WebList
@@ -8421,15 +8288,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_additionalasset_reportlist_row" LANGUAG
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_ApproveAllForDestruction
-CREATE FUNCTION dbo."usp_processsalesorderline_approveallfordestruction"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "destructionapproveddate" date DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "assetmodelid" = coalesce($1, t."assetmodelid"), "assetserialno" = coalesce($2, t."assetserialno"), "assetstatusid" = coalesce($3, t."assetstatusid"), "assettypeid" = coalesce($4, t."assettypeid"), "consignmentclientid" = coalesce($5, t."consignmentclientid"), "filterassetmatchtypeid" = coalesce($6, t."filterassetmatchtypeid"), "locationid" = coalesce($7, t."locationid"), "manufacturerid" = coalesce($8, t."manufacturerid"), "salesorderid" = coalesce($9, t."salesorderid"), "stockcagestocklocationname" = coalesce($10, t."stockcagestocklocationname"), "servicecontractid" = coalesce($11, t."servicecontractid"), "destructionapproveddate" = coalesce($12, t."destructionapproveddate"), "handlingunitstocklocationname" = coalesce($14, t."handlingunitstocklocationname"), "criticalfailurecategoryid" = coalesce($15, t."criticalfailurecategoryid"), "compositeownerclientid" = coalesce($16, t."compositeownerclientid") WHERE t."salesorderlineid" = $13;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveAllForDestruction', "usp_processsalesorderline_approveallfordestruction"."salesorderlineid", '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetStatusID=' || coalesce($3::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($4::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($5::text, 'NULL') || ', ' || '@FilterAssetMatchTypeID=' || coalesce($6::text, 'NULL') || ', ' || '@LocationID=' || coalesce($7::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($8::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($9::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($10::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($11::text, 'NULL') || ', ' || '@DestructionApprovedDate=' || coalesce($12::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($13::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($14::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($15::text, 'NULL') || ', ' || '@CompositeOwnerClientID=' || coalesce($16::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_ApproveAllForDispatch
 CREATE FUNCTION dbo."usp_processsalesorderline_approveallfordispatch"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -8943,23 +8801,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DeleteIncorrectCheckIn', NULL, '@AssetSerialNo=' || coalesce($1::text, 'NULL') || ', ' || '@IsDeleteAsset=' || coalesce($2::text, 'NULL') || ', ' || '@IsDeleteProcessedAssetServiceItem=' || coalesce($3::text, 'NULL') || ', ' || '@SalesOrderNo=' || coalesce($4::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrderLine_Destroy
-CREATE FUNCTION dbo."usp_processsalesorderline_destroy"("salesorderlineid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "isignoredestructionlocked" boolean DEFAULT NULL, "simimeino" text DEFAULT NULL, "simrecoveredynanswerid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "undo" = coalesce($2, false), "stockcagestocklocationname" = coalesce($3, t."stockcagestocklocationname"), "simimeino" = coalesce($5, t."simimeino"), "simrecoveredynanswerid" = coalesce($6, t."simrecoveredynanswerid") WHERE t."salesorderlineid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_Destroy', "usp_processsalesorderline_destroy"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@IsIgnoreDestructionLocked=' || coalesce($4::text, 'NULL') || ', ' || '@SIMIMEINo=' || coalesce($5::text, 'NULL') || ', ' || '@SIMRecoveredYNAnswerID=' || coalesce($6::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_DestroyAll
-CREATE FUNCTION dbo."usp_processsalesorderline_destroyall"("destroyeddate" date DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "ismarkasinactive" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DestroyAll', NULL, '@DestroyedDate=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@IsMarkAsInactive=' || coalesce($3::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_Destroyed_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_destroyed_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_destroyed_reportlist"("salesorderid" integer DEFAULT NULL)
@@ -8969,65 +8810,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_destroyed_reportlist_row" LANGUAGE sql 
            t."totalassetcount"
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_DestructionApprovalList
-CREATE TYPE dbo."usp_getsalesorderline_destructionapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "weighbridgeticketname" text, "assetmodelname" text, "manufacturername" text, "manufacturerid" integer, "locationid" integer, "badgeclientname" text, "labelclientname" text, "filterassetmatchtypeid" integer, "assetmatchtypename" text, "isinstorage" boolean, "stockcagestocklocationname" text, "servicecontractfullname" text, "servicecontractid" integer, "checkedindate" date, "destructionapproveddate" date, "handlingunitstocklocationname" text, "originatorclientid" integer, "originatorclientname" text, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "compositeownerclientid" integer, "compositeownerclientname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_destructionapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "destructionapproveddate" date DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_destructionapprovallist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           t."assetserialno",
-           t."assetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isselected",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."trafficlightid",
-           t."weighbridgeticketname",
-           t."assetmodelname",
-           t."manufacturername",
-           t."manufacturerid",
-           t."locationid",
-           t."badgeclientname",
-           t."labelclientname",
-           t."filterassetmatchtypeid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."isinstorage",
-           t."stockcagestocklocationname",
-           t."servicecontractfullname",
-           t."servicecontractid",
-           t."checkedindate",
-           t."destructionapproveddate",
-           t."handlingunitstocklocationname",
-           t."originatorclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."criticalfailurecategoryid",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."stocklayerstocklocationfullname",
-           t."compositeownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assetstatusid" = $3)
-      AND ($4 IS NULL OR t."assettypeid" = $4)
-      AND ($5 IS NULL OR t."consignmentclientid" = $5)
-      AND ($6 IS NULL OR t."salesorderid" = $6)
-      AND ($7 IS NULL OR t."manufacturerid" = $7)
-      AND ($8 IS NULL OR t."locationid" = $8)
-      AND ($9 IS NULL OR t."filterassetmatchtypeid" = $9)
-      AND ($10 IS NULL OR upper(t."stockcagestocklocationname") = upper($10))
-      AND ($11 IS NULL OR t."servicecontractid" = $11)
-      AND ($12 IS NULL OR t."destructionapproveddate" = $12)
-      AND ($13 IS NULL OR upper(t."handlingunitstocklocationname") = upper($13))
-      AND ($15 IS NULL OR t."criticalfailurecategoryid" = $15)
-      AND ($16 IS NULL OR t."compositeownerclientid" = $16)
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -9042,39 +8824,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_destructionapproved_reportlist_row" LAN
            t."totalassetcount"
     FROM dbo."salesorderline" t
     WHERE ($3 IS NULL OR t."salesorderid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_DestructionList
-CREATE TYPE dbo."usp_getsalesorderline_destructionlist_row" AS ("assetid" integer, "assetserialno" text, "assettypename" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "ownerclientname" text, "assetstatusname" text, "assetmodelname" text, "manufacturername" text, "badgeclientname" text, "labelclientname" text, "weighbridgeticketname" text, "assetmatchtypename" text, "consignmentclientname" text, "destructionapproveddate" date, "servicecontractfullname" text, "destroyeddate" date, "handlingunitstocklocationname" text, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "isdestructionapproved" boolean, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_destructionlist"("destroyeddate" date DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_destructionlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetserialno",
-           t."assettypename",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."trafficlightid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assetmodelname",
-           t."manufacturername",
-           t."badgeclientname",
-           t."labelclientname",
-           t."weighbridgeticketname",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."destructionapproveddate",
-           t."servicecontractfullname",
-           t."destroyeddate",
-           t."handlingunitstocklocationname",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."stocklayerstocklocationfullname",
-           t."isdestructionapproved",
-           t."stocklocationname"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."destroyeddate" = $1)
-      AND ($2 IS NULL OR upper(t."stocklocationname") = upper($2))
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -10931,14 +10680,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoApproveAllForDispatch', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@DispatchApprovedDate=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@IsInStorage=' || coalesce($6::text, 'NULL') || ', ' || '@IsNotInStorage=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($11::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($12::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($13::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($14::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($15::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_UndoDestructionApproval
-CREATE FUNCTION dbo."usp_processsalesorderline_undodestructionapproval"("salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoDestructionApproval', "usp_processsalesorderline_undodestructionapproval"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrderLine_UndoDispatchApprovalList

@@ -57,7 +57,7 @@ DECLARE
 BEGIN
     SELECT o.consignmentclientid INTO v_clientid FROM dbo.salesorder o WHERE o.salesorderid = $1;
     IF NOT FOUND THEN
-        RAISE EXCEPTION 'The consignment order % does not exist', $1;
+        RAISE EXCEPTION '*The consignment order % does not exist', $1;
     END IF;
     UPDATE dbo.salesorderlineimport i SET "AssetSerialNo" = nullif(btrim(i."AssetSerialNo"), '')
     WHERE i."SalesOrderID" = $1;
@@ -123,7 +123,7 @@ CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_Commit(SalesOrderID integer DEFAUL
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     IF EXISTS (SELECT 1 FROM dbo.salesorderlineimport i WHERE i."SalesOrderID" = $1 AND NOT coalesce(i."IsValid", false)) THEN
-        RAISE EXCEPTION 'All invalid rows must be resolved or discarded before Assets can be added to the Consignment Order';
+        RAISE EXCEPTION '*All invalid rows must be resolved or discarded before Assets can be added to the Consignment Order';
     END IF;
     INSERT INTO dbo.salesorderline (salesorderid, assetserialno, assetid, consignmentclientid, assettypeid, assettypename,
             originalassettypeid, assetmodelid, assetmodelname, originalassetmodelid, manufacturerid, manufacturername,
