@@ -5163,22 +5163,6 @@ BEGIN
     INSERT INTO dbo."dispatchload" DEFAULT VALUES;
 END $$;
 
--- Silos/DispatchLoad_Cancel
-CREATE FUNCTION dbo."usp_processdispatchload_cancel"("dispatchloadid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchLoad_Cancel', "usp_processdispatchload_cancel"."dispatchloadid", '@DispatchLoadID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DispatchLoad_Dispatch
-CREATE FUNCTION dbo."usp_processdispatchload_dispatch"("dispatchloadid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchLoad_Dispatch', "usp_processdispatchload_dispatch"."dispatchloadid", '@DispatchLoadID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/DispatchLoad_SimpleList
 CREATE TYPE dbo."usp_getdispatchload_simplelist_row" AS ("dispatchloadid" integer, "dispatchloadnotext" text, "isallopen" boolean);
 CREATE FUNCTION dbo."usp_getdispatchload_simplelist"("isallopen" boolean DEFAULT NULL)
@@ -5325,14 +5309,6 @@ BEGIN
     END IF;
 END $$;
 
--- Silos/DispatchOrder_AvailableToProcess
-CREATE FUNCTION dbo."usp_processdispatchorder_availabletoprocess"("dispatchorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_AvailableToProcess', "usp_processdispatchorder_availabletoprocess"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/DispatchOrder_ByDispatchLoadID
 CREATE TYPE dbo."usp_getdispatchorder_bydispatchloadid_row" AS ("dispatchorderid" integer, "isallassetsdispatched" boolean, "issingle" boolean, "dispatchloadid" integer, "dispatchorderfullname" text);
 CREATE FUNCTION dbo."usp_getdispatchorder_bydispatchloadid"("dispatchloadid" integer DEFAULT NULL)
@@ -5345,30 +5321,6 @@ RETURNS SETOF dbo."usp_getdispatchorder_bydispatchloadid_row" LANGUAGE sql STABL
     FROM dbo."dispatchorder" t
     ORDER BY t."dispatchorderid"
 $$;
-
--- Silos/DispatchOrder_CalcTotals
-CREATE FUNCTION dbo."usp_processdispatchorder_calctotals"("dispatchorderid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_CalcTotals', "usp_processdispatchorder_calctotals"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/DispatchOrder_Cancel
-CREATE FUNCTION dbo."usp_processdispatchorder_cancel"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_Cancel', NULL, NULL);
-END $$;
-
--- Silos/DispatchOrder_Complete
-CREATE FUNCTION dbo."usp_processdispatchorder_complete"("dispatchorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_Complete', "usp_processdispatchorder_complete"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
 
 -- Silos/DispatchOrder_DispatchList, DispatchOrder_InvalidImport
 CREATE TYPE dbo."usp_getdispatchorder_dispatchlist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "dispatcheddate" date, "dispatchedfromstockcagestocklocationcount" integer, "dispatchorderid" integer, "dispatchordertypename" text, "salesorderlinecount" integer, "trafficlightid" integer, "dispatchtoclientname" text, "dispatchordernotext" text, "hasnonzerotransportcostdispatchloadorder" boolean, "assetserialno" text, "dispatchorderimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
@@ -5393,21 +5345,6 @@ RETURNS SETOF dbo."usp_getdispatchorder_dispatchlist_row" LANGUAGE sql STABLE AS
     FROM dbo."dispatchorder" t
     WHERE ($3 IS NULL OR t."consignmentclientid" = $3)
       AND ($5 IS NULL OR t."dispatchorderid" = $5)
-    ORDER BY t."dispatchorderid"
-$$;
-
--- Silos/DispatchOrder_InvalidImport
-CREATE TYPE dbo."usp_getdispatchorder_invalidimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "dispatchorderimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
-CREATE FUNCTION dbo."usp_getdispatchorder_invalidimport"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."dispatchorderid",
-           t."dispatchorderimportid",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage"
-    FROM dbo."dispatchorder" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
     ORDER BY t."dispatchorderid"
 $$;
 
@@ -5476,39 +5413,6 @@ RETURNS SETOF dbo."usp_getdispatchorder_simplelist_row" LANGUAGE sql STABLE AS $
            t."dispatchloadid"
     FROM dbo."dispatchorder" t
     WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."dispatchorderid"
-$$;
-
--- Silos/DispatchOrder_StockCageValidate
-CREATE TYPE dbo."usp_getdispatchorder_stockcagevalidate_row" AS ("isactive" boolean, "iswholestockcage" boolean, "dispatchorderid" integer, "hasdispatchorderstocklocation" boolean, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "locationid" integer, "locationname" text, "pickedmovementcount" integer, "totalassetcount" integer, "isempty" boolean);
-CREATE FUNCTION dbo."usp_getdispatchorder_stockcagevalidate"("dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_stockcagevalidate_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isactive",
-           t."iswholestockcage",
-           t."dispatchorderid",
-           t."hasdispatchorderstocklocation",
-           t."stockcagestocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."pickedmovementcount",
-           t."totalassetcount",
-           t."isempty"
-    FROM dbo."dispatchorder" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
-    ORDER BY t."dispatchorderid"
-$$;
-
--- Silos/DispatchOrder_ValidImport
-CREATE TYPE dbo."usp_getdispatchorder_validimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "dispatchorderimportid" integer, "rowno" integer);
-CREATE FUNCTION dbo."usp_getdispatchorder_validimport"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."dispatchorderid",
-           t."dispatchorderimportid",
-           t."rowno"
-    FROM dbo."dispatchorder" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
     ORDER BY t."dispatchorderid"
 $$;
 
@@ -5619,40 +5523,6 @@ END $$;
 -- DispatchOrderImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/DispatchOrderImport_Commit
-CREATE FUNCTION dbo."usp_processdispatchorderimport_commit"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_Commit', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DispatchOrderImport_Delete
-CREATE FUNCTION dbo."usp_processdispatchorderimport_delete"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."dispatchorderimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."dispatchorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_Delete', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DispatchOrderImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processdispatchorderimport_deleteinvalid"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."dispatchorderimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."dispatchorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_DeleteInvalid', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DispatchOrderImport_Validate
-CREATE FUNCTION dbo."usp_processdispatchorderimport_validate"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_Validate', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- DispatchOrderPriority
 -- ----------------------------------------------------------------------------------------------------
@@ -5684,13 +5554,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- DispatchOrderStockLocation
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/DispatchOrderStockLocation_LayerList
-CREATE FUNCTION dbo."usp_getdispatchorderstocklocation_layerlist"("dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."dispatchorderstocklocation" LANGUAGE sql STABLE AS $$
-    SELECT t.* FROM dbo."dispatchorderstocklocation" t
-    ORDER BY t."dispatchorderstocklocationid"
-$$;
 
 -- Silos/DispatchOrderStockLocation_List
 CREATE TYPE dbo."usp_getdispatchorderstocklocation_list_row" AS ("availabletoprocessdate" date, "consignmentclientname" text, "dispatchorderassetcount" integer, "dispatchorderid" integer, "dispatchordernotext" text, "dispatchorderpriorityid" integer, "handlingunitstocklocationname" text, "locationid" integer, "priorityname" text, "stockcagestocklocationname" text, "stocklocationid" integer, "stocklocationstocklocationid" integer, "trafficlightid" integer);
@@ -5731,31 +5594,6 @@ RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" LANG
            t."trafficlightid",
            t."alldispatchorderassetcount",
            t."stocklocationstocklocationid"
-    FROM dbo."dispatchorderstocklocation" t
-    ORDER BY t."dispatchorderstocklocationid"
-$$;
-
--- Silos/DispatchOrderStockLocation_StockCageList
-CREATE TYPE dbo."usp_getdispatchorderstocklocation_stockcagelist_row" AS ("anotherdispatchorderassetcount" integer, "currentdispatchorderassetcount" integer, "dispatchorderid" integer, "handlingunitstocklocationname" text, "hascurrentdispatchorderasset" boolean, "isavailabletoprocess" boolean, "iswholestockcage" boolean, "locationid" integer, "locationname" text, "nodispatchorderassetcount" integer, "pickedmovementcount" integer, "stockcagelayercount" integer, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocklocationstocklocationname" text, "totalassetcount" integer, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getdispatchorderstocklocation_stockcagelist"("dispatchorderid" integer DEFAULT NULL, "hascurrentdispatchorderasset" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."anotherdispatchorderassetcount",
-           t."currentdispatchorderassetcount",
-           t."dispatchorderid",
-           t."handlingunitstocklocationname",
-           t."hascurrentdispatchorderasset",
-           t."isavailabletoprocess",
-           t."iswholestockcage",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."nodispatchorderassetcount",
-           t."pickedmovementcount",
-           t."stockcagelayercount",
-           t."stockcagestocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."totalassetcount",
-           t."trafficlightid"
     FROM dbo."dispatchorderstocklocation" t
     ORDER BY t."dispatchorderstocklocationid"
 $$;
@@ -8294,15 +8132,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveAllForDispatch', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@FailureCategoryID=' || coalesce($6::text, 'NULL') || ', ' || '@FilterAssetMatchTypeID=' || coalesce($7::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($8::text, 'NULL') || ', ' || '@IsInStorage=' || coalesce($9::text, 'NULL') || ', ' || '@IsNotInStorage=' || coalesce($10::text, 'NULL') || ', ' || '@LocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($12::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($13::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($14::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($15::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($16::text, 'NULL') || ', ' || '@IsRepatriation=' || coalesce($17::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($18::text, 'NULL') || ', ' || '@ReturnReasonID=' || coalesce($19::text, 'NULL') || ', ' || '@ModelGroupID=' || coalesce($20::text, 'NULL') || ', ' || '@WorkflowTypeID=' || coalesce($21::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($22::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_ApproveDispatch
-CREATE FUNCTION dbo."usp_processsalesorderline_approvedispatch"("salesorderlineid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "dispatchorderid" = coalesce($2, t."dispatchorderid"), "undo" = coalesce($3, false) WHERE t."salesorderlineid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveDispatch', "usp_processsalesorderline_approvedispatch"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL') || ', ' || '@Undo=' || coalesce($3::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrderLine_AssetMatchTypeID
@@ -12214,14 +12043,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DispatchPalletParentStockLocationID', "usp_processstocklocation_dispatchpalletparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_EmptyStockCage
-CREATE FUNCTION dbo."usp_processstocklocation_emptystockcage"("stockcagestocklocationid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_EmptyStockCage', NULL, '@StockCageStockLocationID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL'));
 END $$;
 
 -- Silos/StockLocation_GenerateStockCage
