@@ -202,12 +202,19 @@ BEGIN
     PERFORM dbo.usp_ProcessDispatchOrder_CalcTotals($1);
 END $$;
 
--- Stock Cages for Picking: the cages that hold assets of the order still to pick.
+-- Stock Cages for Picking: the cages that hold assets of the order still to pick. A line's cage is the one it
+-- names, else cage "C<id>".
+CREATE FUNCTION dbo.SalesOrderLine_StockCageName(l dbo.salesorderline)
+RETURNS text LANGUAGE sql IMMUTABLE AS $$
+    SELECT coalesce(l.stockcagestocklocationname, 'C' || l.stockcagestocklocationid)
+$$;
+
 CREATE FUNCTION dbo.StockCage_ID(StockCageStockLocationName text)
 RETURNS integer LANGUAGE sql STABLE AS $$
-    SELECT coalesce((SELECT s.stocklocationid FROM dbo.stocklocation s WHERE upper(s.stockcagestocklocationname) = upper($1)
-                     AND s.stocklocationtypeid = 3 ORDER BY s.stocklocationid LIMIT 1),
-                    (SELECT max(l.stockcagestocklocationid) FROM dbo.salesorderline l WHERE upper(l.stockcagestocklocationname) = upper($1)))
+    SELECT coalesce((SELECT s.stocklocationid FROM dbo.stocklocation s WHERE s.stocklocationtypeid = 3
+                     AND upper(btrim($1)) IN (upper(s.stockcagestocklocationname), 'C' || s.stocklocationid)
+                     ORDER BY s.stocklocationid LIMIT 1),
+                    (SELECT max(l.stockcagestocklocationid) FROM dbo.salesorderline l WHERE upper(dbo.SalesOrderLine_StockCageName(l)) = upper($1)))
 $$;
 
 CREATE TYPE dbo."usp_getdispatchorder_stockcagevalidate_row" AS ("isactive" boolean, "iswholestockcage" boolean, "dispatchorderid" integer, "hasdispatchorderstocklocation" boolean, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "locationid" integer, "locationname" text, "pickedmovementcount" integer, "totalassetcount" integer, "isempty" boolean);
@@ -219,7 +226,7 @@ RETURNS SETOF dbo."usp_getdispatchorder_stockcagevalidate_row" LANGUAGE sql STAB
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid = 1 AND dbo.SalesOrderLine_IsInStock(l))::int AS mine,
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid IN (2, 3, 4))::int AS picked,
                  max(l.locationid) AS locationid
-          FROM dbo.salesorderline l WHERE upper(l.stockcagestocklocationname) = upper($2)) c
+          FROM dbo.salesorderline l WHERE upper(dbo.SalesOrderLine_StockCageName(l)) = upper($2)) c
     WHERE dbo.StockCage_ID($2) IS NOT NULL
 $$;
 
@@ -231,16 +238,16 @@ RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagelist_row" LANGUAGE
            c.mine = c.total, c.locationid, (SELECT x.locationname FROM dbo.location x WHERE x.locationid = c.locationid),
            c.total - c.mine - c.another, c.picked, c.layers, dbo.StockCage_ID(c.cage), c.cage, c.sl, c.total,
            CASE WHEN c.mine = 0 THEN 1 ELSE 2 END
-    FROM (SELECT l.stockcagestocklocationname AS cage, max(l.locationid) AS locationid, max(l.handlingunitstocklocationname) AS hu,
+    FROM (SELECT dbo.SalesOrderLine_StockCageName(l) AS cage, max(l.locationid) AS locationid, max(l.handlingunitstocklocationname) AS hu,
                  max(l.stocklocationstocklocationname) AS sl, count(DISTINCT l.stocklayerstocklocationname)::int AS layers,
                  count(*) FILTER (WHERE coalesce(l.dispatchapprovedstatusid, 0) < 2)::int AS total,
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid = 1)::int AS mine,
                  count(*) FILTER (WHERE l.dispatchorderid <> $1 AND l.dispatchapprovedstatusid = 1)::int AS another,
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid IN (2, 3, 4))::int AS picked
           FROM dbo.salesorderline l
-          WHERE l.stockcagestocklocationname IS NOT NULL AND dbo.SalesOrderLine_IsInStock(l)
+          WHERE dbo.SalesOrderLine_StockCageName(l) IS NOT NULL AND dbo.SalesOrderLine_IsInStock(l)
             AND ($3 IS NULL OR l.locationid = $3)
-          GROUP BY l.stockcagestocklocationname) c
+          GROUP BY dbo.SalesOrderLine_StockCageName(l)) c
     WHERE (c.mine > 0 OR c.picked > 0) AND ($2 IS NULL OR (c.mine > 0) = $2)
     ORDER BY c.cage
 $$;
@@ -257,7 +264,7 @@ RETURNS SETOF dbo."usp_getdispatchorderstocklocation_layerlist_row" LANGUAGE sql
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid = 1)::int AS mine,
                  count(*) FILTER (WHERE l.dispatchorderid <> $1 AND l.dispatchapprovedstatusid = 1)::int AS another
           FROM dbo.salesorderline l
-          WHERE upper(l.stockcagestocklocationname) = upper($2) AND dbo.SalesOrderLine_IsInStock(l)
+          WHERE upper(dbo.SalesOrderLine_StockCageName(l)) = upper($2) AND dbo.SalesOrderLine_IsInStock(l)
           GROUP BY l.stocklayerstocklocationname) c
     ORDER BY c.layer
 $$;
@@ -268,12 +275,13 @@ RETURNS void LANGUAGE plpgsql AS $$
 DECLARE
     v_cage text;
 BEGIN
-    v_cage := coalesce((SELECT s.stockcagestocklocationname FROM dbo.stocklocation s WHERE s.stocklocationid = $1),
+    v_cage := coalesce((SELECT coalesce(s.stockcagestocklocationname, 'C' || s.stocklocationid) FROM dbo.stocklocation s
+                        WHERE s.stocklocationid = $1),
                        (SELECT max(l.stockcagestocklocationname) FROM dbo.salesorderline l WHERE l.stockcagestocklocationid = $1));
     UPDATE dbo.salesorderline l SET dispatchapprovedstatusid = 2, dispatchpalletstocklocationname = v_cage,
         dispatchlayerstocklocationname = l.stocklayerstocklocationname
     WHERE l.dispatchorderid = $2 AND l.dispatchapprovedstatusid = 1 AND dbo.SalesOrderLine_IsInStock(l)
-      AND (l.stockcagestocklocationid = $1 OR upper(l.stockcagestocklocationname) = upper(v_cage));
+      AND (l.stockcagestocklocationid = $1 OR upper(dbo.SalesOrderLine_StockCageName(l)) = upper(v_cage));
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The stock cage holds no assets of this dispatch order to pick';
     END IF;
