@@ -2387,42 +2387,6 @@ BEGIN
     DELETE FROM dbo."clientinvoice" t WHERE t."clientinvoiceid" = $1;
 END $$;
 
--- Silos/ClientInvoice_AddInvoiceGroup
-CREATE FUNCTION dbo."usp_processclientinvoice_addinvoicegroup"(INOUT "clientinvoicecount" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."clientinvoice" AS t ("clientinvoicegroupid") VALUES ($2);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_AddInvoiceGroup', NULL, '@ClientInvoiceCount=' || coalesce($1::text, 'NULL') || ', ' || '@ClientInvoiceGroupID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_AddManual
-CREATE FUNCTION dbo."usp_processclientinvoice_addmanual"("clientid" integer DEFAULT NULL, INOUT "clientinvoiceid" integer DEFAULT NULL, "clientporef" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."clientinvoice" AS t ("clientid", "clientporef") VALUES ($1, $3) RETURNING t."clientinvoiceid" INTO "usp_processclientinvoice_addmanual"."clientinvoiceid";
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_AddManual', "usp_processclientinvoice_addmanual"."clientinvoiceid", '@ClientID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientInvoiceID=' || coalesce($2::text, 'NULL') || ', ' || '@ClientPORef=' || coalesce($3::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_AddSeparate
-CREATE FUNCTION dbo."usp_processclientinvoice_addseparate"("salesorderid" integer DEFAULT NULL, INOUT "clientinvoicecount" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."clientinvoice" AS t ("salesorderid") VALUES ($1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_AddSeparate', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientInvoiceCount=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_CalcTotals
-CREATE FUNCTION dbo."usp_processclientinvoice_calctotals"("clientinvoiceid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL, "isovernight" boolean DEFAULT NULL, "webuid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."clientinvoice" AS t SET "webuid" = coalesce($4, t."webuid") WHERE t."clientinvoiceid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_CalcTotals', "usp_processclientinvoice_calctotals"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($2::text, 'NULL') || ', ' || '@IsOvernight=' || coalesce($3::text, 'NULL') || ', ' || '@WebUID=' || coalesce($4::text, 'NULL'));
-END $$;
-
 -- Silos/ClientInvoice_EmailList
 CREATE TYPE dbo."usp_getclientinvoice_emaillist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "invoiceref" text, "isemailinvoice" boolean);
 CREATE FUNCTION dbo."usp_getclientinvoice_emaillist"()
@@ -2550,35 +2514,6 @@ RETURNS SETOF dbo."usp_getclientinvoice_search_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."clientinvoiceid"
 $$;
 
--- Silos/ClientInvoice_StatementApproved
-CREATE FUNCTION dbo."usp_processclientinvoice_statementapproved"(INOUT "clientinvoiceid" integer DEFAULT NULL, "approvalmethodid" integer DEFAULT NULL, "approvalnotes" text DEFAULT NULL, "statementapprovedbycontactid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."clientinvoice" AS t ("approvalmethodid", "approvalnotes", "statementapprovedbycontactid", "webuid") VALUES ($2, $3, $4, $5) RETURNING t."clientinvoiceid" INTO "usp_processclientinvoice_statementapproved"."clientinvoiceid";
-    ELSE
-        UPDATE dbo."clientinvoice" AS t SET "approvalmethodid" = coalesce($2, t."approvalmethodid"), "approvalnotes" = coalesce($3, t."approvalnotes"), "statementapprovedbycontactid" = coalesce($4, t."statementapprovedbycontactid"), "webuid" = coalesce($5, t."webuid") WHERE t."clientinvoiceid" = $1;
-    END IF;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_StatementApproved', "usp_processclientinvoice_statementapproved"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL') || ', ' || '@ApprovalMethodID=' || coalesce($2::text, 'NULL') || ', ' || '@ApprovalNotes=' || coalesce($3::text, 'NULL') || ', ' || '@StatementApprovedByContactID=' || coalesce($4::text, 'NULL') || ', ' || '@WebUID=' || coalesce($5::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_StatementCancelled
-CREATE FUNCTION dbo."usp_processclientinvoice_statementcancelled"(INOUT "clientinvoiceid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_StatementCancelled', "usp_processclientinvoice_statementcancelled"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_StatementConfirmed
-CREATE FUNCTION dbo."usp_processclientinvoice_statementconfirmed"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_StatementConfirmed', "usp_processclientinvoice_statementconfirmed"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/ClientInvoice_StatementWebList
 CREATE TYPE dbo."usp_getclientinvoice_statementweblist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "fromdate" date, "invoicefrequencyname" text, "invoiceref" text, "invoicestatusid" integer, "invoicestatusname" text, "invoicetypeid" integer, "invoicetypename" text, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer);
 CREATE FUNCTION dbo."usp_getclientinvoice_statementweblist"("statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "invoicestatusid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL)
@@ -2672,44 +2607,6 @@ RETURNS SETOF dbo."usp_getclientinvoicecreditline_row" LANGUAGE sql STABLE AS $$
            t."clientid"
     FROM dbo."clientinvoicecreditline" t
     WHERE ($1 IS NULL OR t."clientinvoicecreditlineid" = $1)
-    ORDER BY t."clientinvoicecreditlineid"
-$$;
-
--- Silos/ClientInvoiceCreditLine
-CREATE FUNCTION dbo."usp_saveclientinvoicecreditline"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."clientinvoicecreditline" DEFAULT VALUES;
-END $$;
-
--- Silos/ClientInvoiceCreditLine
-CREATE FUNCTION dbo."usp_deleteclientinvoicecreditline"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    NULL;  -- nothing the tables hold matches its parameters
-END $$;
-
--- Silos/ClientInvoiceCreditLine_List
-CREATE TYPE dbo."usp_getclientinvoicecreditline_list_row" AS ("clientinvoicecreditlineid" integer, "clientinvoiceid" integer, "invoicelineno" text, "itemprice" numeric, "itemqty" integer, "linepriceexcvat" numeric, "ncrref" text, "linetypename" text, "shortdescription" text, "statementversionno" integer, "trafficlightid" integer, "relatedclientinvoicesummarylineno" text, "isfutureversion" boolean, "clientid" integer);
-CREATE FUNCTION dbo."usp_getclientinvoicecreditline_list"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicecreditline_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoicecreditlineid",
-           t."clientinvoiceid",
-           t."invoicelineno",
-           t."itemprice",
-           t."itemqty",
-           t."linepriceexcvat",
-           t."ncrref",
-           t."linetypename",
-           t."shortdescription",
-           t."statementversionno",
-           t."trafficlightid",
-           t."relatedclientinvoicesummarylineno",
-           t."isfutureversion",
-           t."clientid"
-    FROM dbo."clientinvoicecreditline" t
     ORDER BY t."clientinvoicecreditlineid"
 $$;
 
@@ -2962,70 +2859,6 @@ $$;
 -- ClientInvoiceLine
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientInvoiceLine
-CREATE TYPE dbo."usp_getclientinvoiceline_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoicelineid" integer, "clientname" text, "clientpriceid" integer, "clientpriceref" text, "compositeenddate" date, "compositestartdate" date, "dispatchloadid" integer, "dispatchorderno" integer, "failurecode" text, "fromdate" date, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "noofdays" integer, "processeddate" date, "processeddatetime" timestamp, "salesorderid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemname" text, "smartmetergroupid" integer, "smartmetergroupname" text, "todate" date, "trafficlightid" integer, "certificateno" integer, "dispatchloadno" integer, "stocklocationname" text, "isassetactivity" boolean, "isassetstorage" boolean, "isallresortandpalletisation" boolean, "clientinvoiceid" integer, "destructioncertificateid" integer, "stocktakeref" text, "hasclientinvoiceid" integer, "istransportinboundcostplusbasis" boolean, "istransportoutboundcostplusbasis" boolean, "invoiceref" text, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text, "istonnedestroyed" boolean, "hasclientprice" boolean, "hasnoclientprice" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text);
-CREATE FUNCTION dbo."usp_getclientinvoiceline"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "processeddate" date DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "certificateno" integer DEFAULT NULL, "dispatchloadno" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL, "hasclientprice" boolean DEFAULT NULL, "hasnoclientprice" boolean DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           t."clientinvoicelineid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."clientpriceid",
-           t."clientpriceref",
-           t."compositeenddate",
-           t."compositestartdate",
-           t."dispatchloadid",
-           t."dispatchorderno",
-           t."failurecode",
-           t."fromdate",
-           t."hazardgroupid",
-           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."noofdays",
-           t."processeddate",
-           t."processeddatetime",
-           t."salesorderid",
-           t."salesorderno",
-           t."servicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."serviceitemname",
-           t."smartmetergroupid",
-           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
-           t."todate",
-           t."trafficlightid",
-           t."certificateno",
-           t."dispatchloadno",
-           t."stocklocationname",
-           t."isassetactivity",
-           t."isassetstorage",
-           t."isallresortandpalletisation",
-           t."clientinvoiceid",
-           t."destructioncertificateid",
-           t."stocktakeref",
-           t."hasclientinvoiceid",
-           t."istransportinboundcostplusbasis",
-           t."istransportoutboundcostplusbasis",
-           t."invoiceref",
-           t."hazardousbatteryconsignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
-           t."clientinvoicelinestatusname",
-           t."istonnedestroyed",
-           t."hasclientprice",
-           t."hasnoclientprice",
-           t."clientinvoicegroupid",
-           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid")
-    FROM dbo."clientinvoiceline" t
-    WHERE ($16 IS NULL OR t."clientinvoiceid" = $16)
-    ORDER BY t."clientinvoicelineid"
-$$;
-
 -- Silos/ClientInvoiceLine_AssetActivity
 CREATE TYPE dbo."usp_getclientinvoiceline_assetactivity_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "clientinvoiceid" integer, "dispatchorderno" integer, "failurecategoryname" text, "hazardgroupname" text, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer, "servicecontractname" text, "serviceitemfullname" text, "smartmetergroupname" text, "clientprice" numeric, "certificatenotext" text);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_assetactivity"("clientinvoiceid" integer DEFAULT NULL)
@@ -3113,14 +2946,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_clientinvoicesummary_row" LANGUAGE s
     WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
     ORDER BY t."clientinvoicelineid"
 $$;
-
--- Silos/ClientInvoiceLine_ClientPriceRefresh
-CREATE FUNCTION dbo."usp_processclientinvoiceline_clientpricerefresh"("clientinvoiceid" integer DEFAULT NULL, "ispricerefreshreq" boolean DEFAULT NULL, "isovernight" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_ClientPriceRefresh', NULL, '@ClientInvoiceID=' || coalesce($1::text, 'NULL') || ', ' || '@IsPriceRefreshReq=' || coalesce($2::text, 'NULL') || ', ' || '@IsOvernight=' || coalesce($3::text, 'NULL'));
-END $$;
 
 -- Silos/ClientInvoiceLine_CostPlusTransport
 CREATE TYPE dbo."usp_getclientinvoiceline_costplustransport_row" AS ("clientinvoiceid" integer, "dispatchloadno" integer, "dispatchorderno" integer, "invoicelinetypename" text, "itemcost" numeric, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer);
@@ -3363,14 +3188,6 @@ RETURNS SETOF dbo."usp_getclientinvoicenominalbreakdown_row" LANGUAGE sql STABLE
     ORDER BY t."clientinvoicenominalbreakdownid"
 $$;
 
--- Silos/ClientInvoiceNominalBreakdown_Refresh
-CREATE FUNCTION dbo."usp_processclientinvoicenominalbreakdown_refresh"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceNominalBreakdown_Refresh', NULL, '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceQuery
 -- ----------------------------------------------------------------------------------------------------
@@ -3495,27 +3312,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceSummaryLine
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientInvoiceSummaryLine
-CREATE TYPE dbo."usp_getclientinvoicesummaryline_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoiceid" integer, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "invoicelineno" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "totalpriceexcvat" numeric, "trafficlightid" integer, "clientinvoicelinestatusname" text);
-CREATE FUNCTION dbo."usp_getclientinvoicesummaryline"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicesummaryline_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           t."clientinvoiceid",
-           t."hazardousbatteryconsignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
-           t."invoicelineno",
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."totalpriceexcvat",
-           t."trafficlightid",
-           t."clientinvoicelinestatusname"
-    FROM dbo."clientinvoicesummaryline" t
-    ORDER BY t."clientinvoicesummarylineid"
-$$;
 
 -- Silos/ClientInvoiceSummaryLine_FullList
 CREATE TYPE dbo."usp_getclientinvoicesummaryline_fulllist_row" AS ("clientinvoiceid" integer, "description" text, "invoicelineno" text, "invoicelinetypename" text, "itemprice" numeric, "itemqty" integer, "totalpriceexcvat" numeric);
@@ -3744,14 +3540,6 @@ RETURNS SETOF dbo."usp_getclientpriceitem_futurepricecount_row" LANGUAGE sql STA
       AND ($4 IS NULL OR t."invoicelinetypeid" = $4)
     ORDER BY t."clientpriceitemid"
 $$;
-
--- Silos/ClientPriceItem_Increment
-CREATE FUNCTION dbo."usp_processclientpriceitem_increment"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "clientpriceitemcount" integer DEFAULT NULL, "fromdate" date DEFAULT NULL, "incrementamt" numeric DEFAULT NULL, "incrementpercent" numeric DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientPriceItem_Increment', NULL, '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientID=' || coalesce($2::text, 'NULL') || ', ' || '@ClientPriceItemCount=' || coalesce($3::text, 'NULL') || ', ' || '@FromDate=' || coalesce($4::text, 'NULL') || ', ' || '@IncrementAmt=' || coalesce($5::text, 'NULL') || ', ' || '@IncrementPercent=' || coalesce($6::text, 'NULL') || ', ' || '@InvoiceLineTypeID=' || coalesce($7::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientPriceReview

@@ -1,0 +1,418 @@
+-- Invoicing (Client Prices, Client Statements/Invoices, Invoiceable Activity), written by hand. An invoice
+-- line (ClientInvoiceLine) is a client's priced activity: a checked-in asset of a consignment order gives an
+-- Asset Check In line (invoice line type 38). Its price is the client price item of the client, line type
+-- (and asset type or model where the price names one) in force on the line's processed date; a line with none
+-- is Missing Prices. An invoice (statement) takes a consignment order's, an invoice group's or no lines
+-- (manual); its totals are the sum of its lines plus its debit lines less its credit lines, with VAT at the
+-- current VAT rate. 210_functions_silos.sql leaves these procedures to this file.
+
+INSERT INTO dbo.vatrate (fromdate, iscurrent, vatrate, trafficlightid)
+SELECT DATE '2011-01-04', true, 20, 1 WHERE NOT EXISTS (SELECT 1 FROM dbo.vatrate);
+
+CREATE FUNCTION dbo.VatRate_Current()
+RETURNS numeric LANGUAGE sql STABLE AS $$
+    SELECT coalesce((SELECT v.vatrate FROM dbo.vatrate v WHERE v.fromdate <= current_date
+                     AND (v.todate IS NULL OR v.todate >= current_date) ORDER BY v.fromdate DESC LIMIT 1), 0)
+$$;
+
+-- The Asset Check In lines of a consignment order's checked-in assets (every order's when NULL) that have none.
+CREATE FUNCTION dbo.ClientInvoiceLine_AddAssetActivity(SalesOrderID integer)
+RETURNS void LANGUAGE sql AS $$
+    INSERT INTO dbo.clientinvoiceline (clientid, salesorderid, salesorderno, assetid, assetserialno, assettypeid, assetmodelid,
+            invoicelinetypeid, itemqty, processeddate, processeddatetime, fromdate, todate, isassetactivity, consignmentclientname)
+    SELECT o.consignmentclientid, l.salesorderid, o.salesorderno, l.assetid, l.assetserialno, l.assettypeid, l.assetmodelid,
+           38, 1, l.checkedindate, l.checkedindate, l.checkedindate, l.checkedindate, true,
+           (SELECT c.clientname FROM dbo.client c WHERE c.clientid = o.consignmentclientid)
+    FROM dbo.salesorderline l JOIN dbo.salesorder o ON o.salesorderid = l.salesorderid
+    WHERE l.checkedindate IS NOT NULL AND ($1 IS NULL OR l.salesorderid = $1)
+      AND NOT EXISTS (SELECT 1 FROM dbo.clientinvoiceline x WHERE x.invoicelinetypeid = 38 AND x.salesorderid = l.salesorderid
+                      AND upper(x.assetserialno) = upper(l.assetserialno));
+$$;
+
+-- Prices the lines not on an approved statement: of the invoice given, else every such line.
+CREATE FUNCTION dbo.usp_ProcessClientInvoiceLine_ClientPriceRefresh(ClientInvoiceID integer DEFAULT NULL,
+        IsPriceRefreshReq boolean DEFAULT NULL, IsOvernight boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE
+    v_invoiceid integer;
+BEGIN
+    IF $1 IS NULL THEN
+        PERFORM dbo.ClientInvoiceLine_AddAssetActivity(NULL);
+    END IF;
+    UPDATE dbo.clientinvoiceline t SET clientpriceid = p.clientpriceid, clientprice = p.clientprice,
+        clientpriceref = p.clientpriceref, markuppercent = p.markuppercent,
+        hasclientprice = p.clientprice IS NOT NULL, hasnoclientprice = p.clientprice IS NULL,
+        linepriceexcvat = p.clientprice * coalesce(t.itemqty, 1), totalpriceexcvat = p.clientprice * coalesce(t.itemqty, 1),
+        totalpricevat = round(p.clientprice * coalesce(t.itemqty, 1) * dbo.VatRate_Current() / 100, 2),
+        totalpriceincvat = p.clientprice * coalesce(t.itemqty, 1) + round(p.clientprice * coalesce(t.itemqty, 1) * dbo.VatRate_Current() / 100, 2),
+        trafficlightid = CASE WHEN p.clientprice IS NULL THEN 3 WHEN t.clientinvoiceid IS NULL THEN 2 ELSE 1 END,
+        clientinvoicelinestatusname = CASE WHEN p.clientprice IS NULL THEN 'Missing Prices'
+                                           WHEN t.clientinvoiceid IS NULL THEN 'Statement Required' ELSE 'On Statement' END
+    FROM dbo.clientinvoiceline l
+    LEFT JOIN LATERAL (
+        SELECT cp.clientpriceid, cp.clientpriceref, i.clientprice, i.markuppercent
+        FROM dbo.clientprice cp JOIN dbo.clientpriceitem i ON i.clientpriceid = cp.clientpriceid
+        WHERE cp.clientid = l.clientid AND cp.invoicelinetypeid = l.invoicelinetypeid
+          AND (cp.assettypeid IS NULL OR cp.assettypeid = l.assettypeid)
+          AND (cp.assetmodelid IS NULL OR cp.assetmodelid = l.assetmodelid)
+          AND i.fromdate <= coalesce(l.processeddate, current_date)
+          AND (i.todate IS NULL OR i.todate >= coalesce(l.processeddate, current_date))
+        ORDER BY (cp.assetmodelid IS NOT NULL) DESC, (cp.assettypeid IS NOT NULL) DESC, i.fromdate DESC, i.clientpriceitemid DESC
+        LIMIT 1) p ON true
+    WHERE t.clientinvoicelineid = l.clientinvoicelineid
+      AND (($1 IS NULL AND (l.clientinvoiceid IS NULL OR l.clientinvoiceid IN
+               (SELECT c.clientinvoiceid FROM dbo.clientinvoice c WHERE c.statementapprovedtext IS NULL)))
+           OR l.clientinvoiceid = $1);
+    FOR v_invoiceid IN SELECT c.clientinvoiceid FROM dbo.clientinvoice c
+                       WHERE ($1 IS NULL AND c.statementapprovedtext IS NULL) OR c.clientinvoiceid = $1 LOOP
+        PERFORM dbo.usp_ProcessClientInvoice_CalcTotals(v_invoiceid);
+    END LOOP;
+END $$;
+
+-- An invoice's totals, summary lines and status from its rows (every invoice when NULL).
+CREATE FUNCTION dbo.usp_ProcessClientInvoice_CalcTotals(ClientInvoiceID integer DEFAULT NULL, IsUpdated boolean DEFAULT NULL,
+        IsOvernight boolean DEFAULT NULL, WebUID integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE
+    v_vat numeric := dbo.VatRate_Current();
+BEGIN
+    UPDATE dbo.clientinvoicedebitline d SET linepriceexcvat = coalesce(d.itemprice, 0) * coalesce(d.itemqty, 1),
+        shortdescription = left(d.description, 50), trafficlightid = 1,
+        linetypename = (SELECT x.linetypename FROM dbo.debitcreditinvoicelinetype x WHERE x.debitcreditinvoicelinetypeid = d.debitcreditinvoicelinetypeid)
+    WHERE $1 IS NULL OR d.clientinvoiceid = $1;
+    UPDATE dbo.clientinvoicecreditline d SET linepriceexcvat = -abs(coalesce(d.itemprice, 0) * coalesce(d.itemqty, 1)),
+        shortdescription = left(d.description, 50), trafficlightid = 1,
+        linetypename = (SELECT x.linetypename FROM dbo.debitcreditinvoicelinetype x WHERE x.debitcreditinvoicelinetypeid = d.debitcreditinvoicelinetypeid)
+    WHERE $1 IS NULL OR d.clientinvoiceid = $1;
+
+    DELETE FROM dbo.clientinvoicesummaryline s WHERE $1 IS NULL OR s.clientinvoiceid = $1;
+    INSERT INTO dbo.clientinvoicesummaryline (clientinvoiceid, clientid, invoicelinetypeid, assettypeid, itemqty, itemprice,
+            totalpriceexcvat, description, clientinvoicelinestatusname, trafficlightid, invoicelineno)
+    SELECT l.clientinvoiceid, max(l.clientid), l.invoicelinetypeid, l.assettypeid, sum(coalesce(l.itemqty, 1))::int,
+           max(l.clientprice), sum(l.linepriceexcvat),
+           (SELECT t.invoicelinetypename FROM dbo.invoicelinetype t WHERE t.invoicelinetypeid = l.invoicelinetypeid)
+               || coalesce(' - ' || (SELECT a.assettypename FROM dbo.assettype a WHERE a.assettypeid = l.assettypeid), ''),
+           CASE WHEN bool_or(NOT coalesce(l.hasclientprice, false)) THEN 'Missing Prices' ELSE 'On Statement' END,
+           CASE WHEN bool_or(NOT coalesce(l.hasclientprice, false)) THEN 3 ELSE 1 END,
+           (row_number() OVER (PARTITION BY l.clientinvoiceid ORDER BY l.invoicelinetypeid, l.assettypeid))::text
+    FROM dbo.clientinvoiceline l
+    WHERE l.clientinvoiceid IS NOT NULL AND ($1 IS NULL OR l.clientinvoiceid = $1)
+    GROUP BY l.clientinvoiceid, l.invoicelinetypeid, l.assettypeid;
+
+    UPDATE dbo.clientinvoice c SET vatrate = v_vat,
+        totalpriceexcvat = t.total, totalpricevat = round(t.total * v_vat / 100, 2),
+        totalpriceincvat = t.total + round(t.total * v_vat / 100, 2),
+        hasclientinvoicecreditline = t.credits > 0, hasclientinvoicedebitline = t.debits > 0,
+        isstatementpendingmissingprices = t.missing > 0 AND c.statementapprovedtext IS NULL AND NOT c.isstatementcancelled,
+        isstatementpending = t.missing = 0 AND c.statementapprovedtext IS NULL AND NOT c.isstatementcancelled AND NOT c.isstatementconfirmed,
+        invoicestatusid = s.id, filterinvoicestatusid = s.id,
+        invoicestatusname = CASE s.id WHEN 1 THEN 'Statement Pending Missing Prices' WHEN 2 THEN 'Statement Pending'
+            WHEN 3 THEN 'Statement Confirmed' WHEN 7 THEN 'Statement Approved' ELSE 'Statement Cancelled' END,
+        trafficlightid = CASE s.id WHEN 1 THEN 3 WHEN 2 THEN 2 ELSE 1 END,
+        invoiceref = coalesce(c.invoiceref, 'INV' || lpad(c.clientinvoiceid::text, 6, '0')),
+        statementdate = coalesce(c.statementdate, current_date), statementversionno = coalesce(c.statementversionno, 1),
+        fromdate = coalesce(t.fromdate, c.fromdate), todate = coalesce(t.todate, c.todate)
+    FROM dbo.clientinvoice c0
+    CROSS JOIN LATERAL (SELECT coalesce((SELECT sum(l.linepriceexcvat) FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = c0.clientinvoiceid), 0)
+                             + coalesce((SELECT sum(d.linepriceexcvat) FROM dbo.clientinvoicedebitline d WHERE d.clientinvoiceid = c0.clientinvoiceid), 0)
+                             + coalesce((SELECT sum(d.linepriceexcvat) FROM dbo.clientinvoicecreditline d WHERE d.clientinvoiceid = c0.clientinvoiceid), 0) AS total,
+                               (SELECT count(*) FROM dbo.clientinvoicecreditline d WHERE d.clientinvoiceid = c0.clientinvoiceid) AS credits,
+                               (SELECT count(*) FROM dbo.clientinvoicedebitline d WHERE d.clientinvoiceid = c0.clientinvoiceid) AS debits,
+                               (SELECT count(*) FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = c0.clientinvoiceid
+                                AND NOT coalesce(l.hasclientprice, false)) AS missing,
+                               (SELECT min(l.processeddate) FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = c0.clientinvoiceid) AS fromdate,
+                               (SELECT max(l.processeddate) FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = c0.clientinvoiceid) AS todate) t
+    CROSS JOIN LATERAL (SELECT CASE WHEN c0.isstatementcancelled THEN 13 WHEN c0.statementapprovedtext IS NOT NULL THEN 7
+                                    WHEN c0.isstatementconfirmed THEN 3 WHEN t.missing > 0 THEN 1 ELSE 2 END AS id) s
+    WHERE c.clientinvoiceid = c0.clientinvoiceid AND ($1 IS NULL OR c0.clientinvoiceid = $1);
+END $$;
+
+-- A new invoice of a client, to which the caller attaches lines.
+CREATE FUNCTION dbo.ClientInvoice_New(ClientID integer, SalesOrderID integer, ClientInvoiceGroupID integer, IsManual boolean,
+        ClientPORef text)
+RETURNS integer LANGUAGE plpgsql AS $$
+DECLARE
+    v_id integer;
+BEGIN
+    INSERT INTO dbo.clientinvoice AS c (clientid, salesorderid, salesorderno, clientinvoicegroupid, ismanual, isnotmanual,
+            isseparate, isinvoicegroup, clientporef, invoicedate, statementdate, fulladdress, lastupdatedtext)
+    SELECT $1, $2, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = $2), $3, $4, NOT $4,
+           $2 IS NOT NULL, $3 IS NOT NULL, $5, current_date, current_date,
+           (SELECT concat_ws(', ', x.address1, x.address2, x.address3) FROM dbo.client x WHERE x.clientid = $1),
+           to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
+    RETURNING c.clientinvoiceid INTO v_id;
+    RETURN v_id;
+END $$;
+
+-- A client with no client price cannot be invoiced for activity.
+CREATE FUNCTION dbo.Client_CheckHasPrice(ClientID integer)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    IF NOT EXISTS (SELECT 1 FROM dbo.clientprice p JOIN dbo.clientpriceitem i ON i.clientpriceid = p.clientpriceid
+                   WHERE p.clientid = $1) THEN
+        RAISE EXCEPTION '*% has no Client Price: set up its Client Prices before it is invoiced',
+            coalesce((SELECT c.clientname FROM dbo.client c WHERE c.clientid = $1), 'The client');
+    END IF;
+END $$;
+
+-- The invoice of a consignment order: its activity lines not on an invoice yet.
+CREATE FUNCTION dbo.usp_ProcessClientInvoice_AddSeparate(SalesOrderID integer DEFAULT NULL, INOUT ClientInvoiceCount integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+DECLARE
+    v_clientid integer;
+    v_id integer;
+BEGIN
+    SELECT o.consignmentclientid INTO v_clientid FROM dbo.salesorder o WHERE o.salesorderid = $1;
+    IF NOT FOUND THEN
+        RAISE EXCEPTION '*The consignment order % does not exist', $1;
+    END IF;
+    PERFORM dbo.Client_CheckHasPrice(v_clientid);
+    PERFORM dbo.ClientInvoiceLine_AddAssetActivity($1);
+    IF NOT EXISTS (SELECT 1 FROM dbo.clientinvoiceline l WHERE l.salesorderid = $1 AND l.clientinvoiceid IS NULL) THEN
+        RAISE EXCEPTION '*The consignment order has no invoiceable activity that is not on an invoice';
+    END IF;
+    v_id := dbo.ClientInvoice_New(v_clientid, $1, NULL, false, NULL);
+    UPDATE dbo.clientinvoiceline l SET clientinvoiceid = v_id, hasclientinvoiceid = v_id,
+        invoiceref = 'INV' || lpad(v_id::text, 6, '0')
+    WHERE l.salesorderid = $1 AND l.clientinvoiceid IS NULL;
+    PERFORM dbo.usp_ProcessClientInvoiceLine_ClientPriceRefresh(v_id);
+    ClientInvoiceCount := 1;
+END $$;
+
+-- The invoice of an invoice group: the activity lines of the group's consignment orders not on an invoice yet.
+CREATE FUNCTION dbo.usp_ProcessClientInvoice_AddInvoiceGroup(INOUT ClientInvoiceCount integer DEFAULT NULL,
+        ClientInvoiceGroupID integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+DECLARE
+    v_clientid integer;
+    v_id integer;
+    v_orderid integer;
+BEGIN
+    SELECT g.clientid INTO v_clientid FROM dbo.clientinvoicegroup g WHERE g.clientinvoicegroupid = $2;
+    PERFORM dbo.Client_CheckHasPrice(v_clientid);
+    FOR v_orderid IN SELECT o.salesorderid FROM dbo.salesorder o WHERE o.clientinvoicegroupid = $2 LOOP
+        PERFORM dbo.ClientInvoiceLine_AddAssetActivity(v_orderid);
+    END LOOP;
+    IF NOT EXISTS (SELECT 1 FROM dbo.clientinvoiceline l JOIN dbo.salesorder o ON o.salesorderid = l.salesorderid
+                   WHERE o.clientinvoicegroupid = $2 AND l.clientinvoiceid IS NULL) THEN
+        RAISE EXCEPTION '*The invoice group has no invoiceable activity that is not on an invoice';
+    END IF;
+    v_id := dbo.ClientInvoice_New(v_clientid, NULL, $2, false, NULL);
+    UPDATE dbo.clientinvoiceline l SET clientinvoiceid = v_id, hasclientinvoiceid = v_id, clientinvoicegroupid = $2,
+        invoiceref = 'INV' || lpad(v_id::text, 6, '0')
+    WHERE l.clientinvoiceid IS NULL AND l.salesorderid IN (SELECT o.salesorderid FROM dbo.salesorder o WHERE o.clientinvoicegroupid = $2);
+    PERFORM dbo.usp_ProcessClientInvoiceLine_ClientPriceRefresh(v_id);
+    ClientInvoiceCount := 1;
+END $$;
+
+-- A manual invoice: no activity lines, its debit and credit lines are added on it.
+CREATE FUNCTION dbo.usp_ProcessClientInvoice_AddManual(ClientID integer DEFAULT NULL, INOUT ClientInvoiceID integer DEFAULT NULL,
+        ClientPORef text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF $1 IS NULL THEN
+        RAISE EXCEPTION '*A client is required';
+    END IF;
+    ClientInvoiceID := dbo.ClientInvoice_New($1, NULL, NULL, true, $3);
+    PERFORM dbo.usp_ProcessClientInvoice_CalcTotals(ClientInvoiceID);
+END $$;
+
+CREATE FUNCTION dbo.ClientInvoice_CheckOpen(ClientInvoiceID integer)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    IF EXISTS (SELECT 1 FROM dbo.clientinvoice c WHERE c.clientinvoiceid = $1
+               AND (c.statementapprovedtext IS NOT NULL OR c.isstatementcancelled)) THEN
+        RAISE EXCEPTION '*The statement is approved or cancelled and cannot be changed';
+    END IF;
+END $$;
+
+CREATE FUNCTION dbo.usp_SaveClientInvoiceCreditLine(INOUT ClientInvoiceCreditLineID integer DEFAULT NULL,
+        ClientInvoiceID integer DEFAULT NULL, Description text DEFAULT NULL, ItemPrice numeric DEFAULT NULL,
+        ItemQty integer DEFAULT NULL, NCRRef text DEFAULT NULL, DebitCreditInvoiceLineTypeID integer DEFAULT NULL,
+        RelatedClientInvoiceSummaryLineID integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.ClientInvoice_CheckOpen($2);
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo.clientinvoicecreditline AS t (clientinvoiceid, description, itemprice, itemqty, ncrref,
+                debitcreditinvoicelinetypeid, relatedclientinvoicesummarylineid, ismanual, clientid)
+        VALUES ($2, $3, $4, coalesce($5, 1), $6, $7, $8, true, (SELECT c.clientid FROM dbo.clientinvoice c WHERE c.clientinvoiceid = $2))
+        RETURNING t.clientinvoicecreditlineid INTO ClientInvoiceCreditLineID;
+    ELSE
+        UPDATE dbo.clientinvoicecreditline t SET description = $3, itemprice = $4, itemqty = coalesce($5, 1), ncrref = $6,
+            debitcreditinvoicelinetypeid = $7, relatedclientinvoicesummarylineid = $8
+        WHERE t.clientinvoicecreditlineid = $1;
+    END IF;
+END $$;
+
+CREATE FUNCTION dbo.usp_DeleteClientInvoiceCreditLine(ClientInvoiceCreditLineID integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.ClientInvoice_CheckOpen((SELECT t.clientinvoiceid FROM dbo.clientinvoicecreditline t WHERE t.clientinvoicecreditlineid = $1));
+    DELETE FROM dbo.clientinvoicecreditline t WHERE t.clientinvoicecreditlineid = $1;
+END $$;
+
+CREATE TYPE dbo."usp_getclientinvoicecreditline_list_row" AS ("clientinvoicecreditlineid" integer, "clientinvoiceid" integer, "invoicelineno" text, "itemprice" numeric, "itemqty" integer, "linepriceexcvat" numeric, "ncrref" text, "linetypename" text, "shortdescription" text, "statementversionno" integer, "trafficlightid" integer, "relatedclientinvoicesummarylineno" text, "isfutureversion" boolean, "clientid" integer);
+CREATE FUNCTION dbo.usp_GetClientInvoiceCreditLine_List(ClientInvoiceID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicecreditline_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t.clientinvoicecreditlineid, t.clientinvoiceid,
+           (row_number() OVER (ORDER BY t.clientinvoicecreditlineid))::text, t.itemprice, t.itemqty, t.linepriceexcvat,
+           t.ncrref, t.linetypename, t.shortdescription, t.statementversionno, t.trafficlightid,
+           (SELECT s.invoicelineno FROM dbo.clientinvoicesummaryline s WHERE s.clientinvoicesummarylineid = t.relatedclientinvoicesummarylineid),
+           t.isfutureversion, t.clientid
+    FROM dbo.clientinvoicecreditline t
+    WHERE t.clientinvoiceid = $1
+    ORDER BY t.clientinvoicecreditlineid
+$$;
+
+CREATE TYPE dbo."usp_getclientinvoicesummaryline_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoiceid" integer, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "invoicelineno" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "totalpriceexcvat" numeric, "trafficlightid" integer, "clientinvoicelinestatusname" text);
+CREATE FUNCTION dbo.usp_GetClientInvoiceSummaryLine(ClientInvoiceID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicesummaryline_row" LANGUAGE sql STABLE AS $$
+    SELECT t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid), t.clientid,
+           t.clientinvoiceid, t.hazardousbatteryconsignmentclientid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.hazardousbatteryconsignmentclientid), t.invoicelineno,
+           t.invoicelinetypeid, (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid),
+           t.itemqty, t.totalpriceexcvat, t.trafficlightid, t.clientinvoicelinestatusname
+    FROM dbo.clientinvoicesummaryline t
+    WHERE t.clientinvoiceid = $1
+    ORDER BY t.clientinvoicesummarylineid
+$$;
+
+-- Invoiceable Activity: the invoice lines by the screen's filters.
+CREATE TYPE dbo."usp_getclientinvoiceline_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoicelineid" integer, "clientname" text, "clientpriceid" integer, "clientpriceref" text, "compositeenddate" date, "compositestartdate" date, "dispatchloadid" integer, "dispatchorderno" integer, "failurecode" text, "fromdate" date, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "noofdays" integer, "processeddate" date, "processeddatetime" timestamp, "salesorderid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemname" text, "smartmetergroupid" integer, "smartmetergroupname" text, "todate" date, "trafficlightid" integer, "certificateno" integer, "dispatchloadno" integer, "stocklocationname" text, "isassetactivity" boolean, "isassetstorage" boolean, "isallresortandpalletisation" boolean, "clientinvoiceid" integer, "destructioncertificateid" integer, "stocktakeref" text, "hasclientinvoiceid" integer, "istransportinboundcostplusbasis" boolean, "istransportoutboundcostplusbasis" boolean, "invoiceref" text, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text, "istonnedestroyed" boolean, "hasclientprice" boolean, "hasnoclientprice" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientprice" numeric, "linepriceexcvat" numeric);
+CREATE FUNCTION dbo.usp_GetClientInvoiceLine(AssetModelID integer DEFAULT NULL, AssetSerialNo text DEFAULT NULL,
+        AssetTypeID integer DEFAULT NULL, ClientID integer DEFAULT NULL, ClientPriceID integer DEFAULT NULL,
+        DispatchOrderNo integer DEFAULT NULL, HazardGroupID integer DEFAULT NULL, InvoiceLineTypeID integer DEFAULT NULL,
+        ProcessedDate date DEFAULT NULL, SalesOrderID integer DEFAULT NULL, ServiceContractID integer DEFAULT NULL,
+        SmartMeterGroupID integer DEFAULT NULL, CertificateNo integer DEFAULT NULL, DispatchLoadNo integer DEFAULT NULL,
+        StockLocationName text DEFAULT NULL, ClientInvoiceID integer DEFAULT NULL,
+        HazardousBatteryConsignmentClientID integer DEFAULT NULL, HasClientPrice boolean DEFAULT NULL,
+        HasNoClientPrice boolean DEFAULT NULL, ClientInvoiceGroupID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
+    SELECT t.assetid, t.assetmodelid, (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.assetmodelid),
+           t.assetserialno, t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
+           t.clientid, t.clientinvoicelineid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.clientid),
+           t.clientpriceid, t.clientpriceref, t.compositeenddate, t.compositestartdate, t.dispatchloadid, t.dispatchorderno,
+           t.failurecode, t.fromdate, t.hazardgroupid, (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = t.hazardgroupid),
+           t.invoicelinetypeid, (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid),
+           t.itemqty, t.noofdays, t.processeddate, t.processeddatetime, t.salesorderid, t.salesorderno, t.servicecontractid,
+           (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid),
+           t.serviceitemname, t.smartmetergroupid,
+           (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = t.smartmetergroupid),
+           t.todate, t.trafficlightid, t.certificateno, t.dispatchloadno, t.stocklocationname, t.isassetactivity, t.isassetstorage,
+           t.isallresortandpalletisation, t.clientinvoiceid, t.destructioncertificateid, t.stocktakeref, t.clientinvoiceid,
+           t.istransportinboundcostplusbasis, t.istransportoutboundcostplusbasis, t.invoiceref, t.hazardousbatteryconsignmentclientid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.hazardousbatteryconsignmentclientid),
+           coalesce(t.clientinvoicelinestatusname, 'Missing Prices'), t.istonnedestroyed, coalesce(t.hasclientprice, false),
+           NOT coalesce(t.hasclientprice, false), t.clientinvoicegroupid,
+           (SELECT x.clientinvoicegroupname FROM dbo.clientinvoicegroup x WHERE x.clientinvoicegroupid = t.clientinvoicegroupid),
+           t.clientprice, t.linepriceexcvat
+    FROM dbo.clientinvoiceline t
+    WHERE ($1 IS NULL OR t.assetmodelid = $1)
+      AND ($2 IS NULL OR upper(t.assetserialno) = upper($2))
+      AND ($3 IS NULL OR t.assettypeid = $3)
+      AND ($4 IS NULL OR t.clientid = $4)
+      AND ($5 IS NULL OR t.clientpriceid = $5)
+      AND ($6 IS NULL OR t.dispatchorderno = $6)
+      AND ($7 IS NULL OR t.hazardgroupid = $7)
+      AND ($8 IS NULL OR t.invoicelinetypeid = $8)
+      AND ($9 IS NULL OR t.processeddate = $9)
+      AND ($10 IS NULL OR t.salesorderid = $10)
+      AND ($11 IS NULL OR t.servicecontractid = $11)
+      AND ($12 IS NULL OR t.smartmetergroupid = $12)
+      AND ($13 IS NULL OR t.certificateno = $13)
+      AND ($14 IS NULL OR t.dispatchloadno = $14)
+      AND ($15 IS NULL OR upper(t.stocklocationname) = upper($15))
+      AND ($16 IS NULL OR t.clientinvoiceid = $16)
+      AND ($17 IS NULL OR t.hazardousbatteryconsignmentclientid = $17)
+      AND (NOT coalesce($18, false) OR coalesce(t.hasclientprice, false))
+      AND (NOT coalesce($19, false) OR NOT coalesce(t.hasclientprice, false))
+      AND ($20 IS NULL OR t.clientinvoicegroupid = $20)
+    ORDER BY t.clientinvoicelineid
+$$;
+
+-- Statement approval (with its file, saved by the screen), confirmation and cancellation.
+CREATE FUNCTION dbo.usp_ProcessClientInvoice_StatementApproved(INOUT ClientInvoiceID integer DEFAULT NULL,
+        ApprovalMethodID integer DEFAULT NULL, ApprovalNotes text DEFAULT NULL, StatementApprovedByContactID integer DEFAULT NULL,
+        WebUID integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.ClientInvoice_CheckOpen($1);
+    IF EXISTS (SELECT 1 FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = $1 AND NOT coalesce(l.hasclientprice, false)) THEN
+        RAISE EXCEPTION '*The statement has lines without a client price and cannot be approved';
+    END IF;
+    UPDATE dbo.clientinvoice c SET approvalmethodid = $2, approvalnotes = $3, statementapprovedbycontactid = $4, webuid = $5,
+        statementapprovedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
+        statementapprovedcontactname = (SELECT x.contactname FROM dbo.contact x WHERE x.contactid = $4)
+    WHERE c.clientinvoiceid = $1;
+    PERFORM dbo.usp_ProcessClientInvoice_CalcTotals($1);
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessClientInvoice_StatementConfirmed(ClientInvoiceID integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.ClientInvoice_CheckOpen($1);
+    IF EXISTS (SELECT 1 FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = $1 AND NOT coalesce(l.hasclientprice, false)) THEN
+        RAISE EXCEPTION '*The statement has lines without a client price and cannot be confirmed';
+    END IF;
+    UPDATE dbo.clientinvoice c SET isstatementconfirmed = true, statementconfirmedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
+    WHERE c.clientinvoiceid = $1;
+    PERFORM dbo.usp_ProcessClientInvoice_CalcTotals($1);
+END $$;
+
+-- Cancelling a statement frees its activity lines for another invoice.
+CREATE FUNCTION dbo.usp_ProcessClientInvoice_StatementCancelled(INOUT ClientInvoiceID integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.ClientInvoice_CheckOpen($1);
+    UPDATE dbo.clientinvoiceline l SET clientinvoiceid = NULL, hasclientinvoiceid = NULL, invoiceref = NULL,
+        clientinvoicelinestatusname = CASE WHEN coalesce(l.hasclientprice, false) THEN 'Statement Required' ELSE 'Missing Prices' END
+    WHERE l.clientinvoiceid = $1;
+    UPDATE dbo.clientinvoice c SET isstatementcancelled = true, statementcancelledtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
+    WHERE c.clientinvoiceid = $1;
+    PERFORM dbo.usp_ProcessClientInvoice_CalcTotals($1);
+END $$;
+
+-- The invoice's totals by nominal code (of its lines' types and its debit and credit lines' types).
+CREATE FUNCTION dbo.usp_ProcessClientInvoiceNominalBreakdown_Refresh(ClientInvoiceID integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    DELETE FROM dbo.clientinvoicenominalbreakdown b WHERE b.clientinvoiceid = $1;
+    INSERT INTO dbo.clientinvoicenominalbreakdown (clientinvoiceid, nominalfullname, totalexcvat)
+    SELECT $1, coalesce(x.nominal, 'No Nominal Code'), sum(x.amount)
+    FROM (SELECT (SELECT t.nominalcode FROM dbo.invoicelinetype t WHERE t.invoicelinetypeid = l.invoicelinetypeid) AS nominal,
+                 l.linepriceexcvat AS amount FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = $1
+          UNION ALL
+          SELECT (SELECT t.nominalcode FROM dbo.debitcreditinvoicelinetype t WHERE t.debitcreditinvoicelinetypeid = d.debitcreditinvoicelinetypeid),
+                 d.linepriceexcvat FROM dbo.clientinvoicedebitline d WHERE d.clientinvoiceid = $1
+          UNION ALL
+          SELECT (SELECT t.nominalcode FROM dbo.debitcreditinvoicelinetype t WHERE t.debitcreditinvoicelinetypeid = d.debitcreditinvoicelinetypeid),
+                 d.linepriceexcvat FROM dbo.clientinvoicecreditline d WHERE d.clientinvoiceid = $1) x
+    GROUP BY x.nominal;
+END $$;
+
+-- Batch increment of the client's current price items (by type filters) from a date: each gets a new item of
+-- the price raised by the amount and/or percent, and the old one ends the day before.
+CREATE FUNCTION dbo.usp_ProcessClientPriceItem_Increment(AssetTypeID integer DEFAULT NULL, ClientID integer DEFAULT NULL,
+        INOUT ClientPriceItemCount integer DEFAULT NULL, FromDate date DEFAULT NULL, IncrementAmt numeric DEFAULT NULL,
+        IncrementPercent numeric DEFAULT NULL, InvoiceLineTypeID integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+DECLARE
+    v_ids integer[];
+BEGIN
+    IF $4 IS NULL THEN
+        RAISE EXCEPTION '*The date the new prices start from is required';
+    END IF;
+    v_ids := array(SELECT DISTINCT ON (i.clientpriceid) i.clientpriceitemid
+                   FROM dbo.clientpriceitem i JOIN dbo.clientprice p ON p.clientpriceid = i.clientpriceid
+                   WHERE ($1 IS NULL OR p.assettypeid = $1) AND ($2 IS NULL OR p.clientid = $2)
+                     AND ($7 IS NULL OR p.invoicelinetypeid = $7) AND i.fromdate < $4 AND (i.todate IS NULL OR i.todate >= $4)
+                   ORDER BY i.clientpriceid, i.fromdate DESC);
+    INSERT INTO dbo.clientpriceitem (clientpriceid, clientid, invoicelinetypeid, assettypeid, assetmodelid, fromdate, markuppercent,
+            clientprice, iscurrent, trafficlightid)
+    SELECT i.clientpriceid, i.clientid, i.invoicelinetypeid, i.assettypeid, i.assetmodelid, $4, i.markuppercent,
+           round((i.clientprice + coalesce($5, 0)) * (1 + coalesce($6, 0) / 100), 2), $4 <= current_date, 1
+    FROM dbo.clientpriceitem i WHERE i.clientpriceitemid = ANY (v_ids);
+    UPDATE dbo.clientpriceitem i SET todate = $4 - 1, iscurrent = ($4 > current_date) WHERE i.clientpriceitemid = ANY (v_ids);
+    ClientPriceItemCount := cardinality(v_ids);
+END $$;
