@@ -2632,26 +2632,6 @@ RETURNS SETOF dbo."usp_getclientinvoicedebitline_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."clientinvoicedebitlineid"
 $$;
 
--- Silos/ClientInvoiceDebitLine
-CREATE FUNCTION dbo."usp_saveclientinvoicedebitline"(INOUT "clientinvoicedebitlineid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "description" text DEFAULT NULL, "itemprice" numeric DEFAULT NULL, "itemqty" integer DEFAULT NULL, "debitcreditinvoicelinetypeid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."clientinvoicedebitline" AS t ("clientinvoiceid", "description", "itemprice", "itemqty", "debitcreditinvoicelinetypeid") VALUES ($2, $3, $4, $5, $6) RETURNING t."clientinvoicedebitlineid" INTO "usp_saveclientinvoicedebitline"."clientinvoicedebitlineid";
-    ELSE
-        UPDATE dbo."clientinvoicedebitline" AS t SET "clientinvoiceid" = $2, "description" = $3, "itemprice" = $4, "itemqty" = $5, "debitcreditinvoicelinetypeid" = $6 WHERE t."clientinvoicedebitlineid" = $1;
-    END IF;
-END $$;
-
--- Silos/ClientInvoiceDebitLine
-CREATE FUNCTION dbo."usp_deleteclientinvoicedebitline"("clientinvoicedebitlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."clientinvoicedebitline" t WHERE t."clientinvoicedebitlineid" = $1;
-END $$;
-
 -- Silos/ClientInvoiceDebitLine_List
 CREATE TYPE dbo."usp_getclientinvoicedebitline_list_row" AS ("clientinvoicedebitlineid" integer, "clientinvoiceid" integer, "invoicelineno" text, "itemprice" numeric, "itemqty" integer, "linepriceexcvat" numeric, "linetypename" text, "shortdescription" text, "statementversionno" integer, "trafficlightid" integer, "isfutureversion" boolean, "clientid" integer);
 CREATE FUNCTION dbo."usp_getclientinvoicedebitline_list"("clientinvoiceid" integer DEFAULT NULL)

@@ -252,6 +252,31 @@ BEGIN
     DELETE FROM dbo.clientinvoicecreditline t WHERE t.clientinvoicecreditlineid = $1;
 END $$;
 
+CREATE FUNCTION dbo.usp_SaveClientInvoiceDebitLine(INOUT ClientInvoiceDebitLineID integer DEFAULT NULL,
+        ClientInvoiceID integer DEFAULT NULL, Description text DEFAULT NULL, ItemPrice numeric DEFAULT NULL,
+        ItemQty integer DEFAULT NULL, DebitCreditInvoiceLineTypeID integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.ClientInvoice_CheckOpen($2);
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo.clientinvoicedebitline AS t (clientinvoiceid, description, itemprice, itemqty, debitcreditinvoicelinetypeid,
+                ismanual, clientid)
+        VALUES ($2, $3, $4, coalesce($5, 1), $6, true, (SELECT c.clientid FROM dbo.clientinvoice c WHERE c.clientinvoiceid = $2))
+        RETURNING t.clientinvoicedebitlineid INTO ClientInvoiceDebitLineID;
+    ELSE
+        UPDATE dbo.clientinvoicedebitline t SET description = $3, itemprice = $4, itemqty = coalesce($5, 1),
+            debitcreditinvoicelinetypeid = $6
+        WHERE t.clientinvoicedebitlineid = $1;
+    END IF;
+END $$;
+
+CREATE FUNCTION dbo.usp_DeleteClientInvoiceDebitLine(ClientInvoiceDebitLineID integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.ClientInvoice_CheckOpen((SELECT t.clientinvoiceid FROM dbo.clientinvoicedebitline t WHERE t.clientinvoicedebitlineid = $1));
+    DELETE FROM dbo.clientinvoicedebitline t WHERE t.clientinvoicedebitlineid = $1;
+END $$;
+
 CREATE TYPE dbo."usp_getclientinvoicecreditline_list_row" AS ("clientinvoicecreditlineid" integer, "clientinvoiceid" integer, "invoicelineno" text, "itemprice" numeric, "itemqty" integer, "linepriceexcvat" numeric, "ncrref" text, "linetypename" text, "shortdescription" text, "statementversionno" integer, "trafficlightid" integer, "relatedclientinvoicesummarylineno" text, "isfutureversion" boolean, "clientid" integer);
 CREATE FUNCTION dbo.usp_GetClientInvoiceCreditLine_List(ClientInvoiceID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoicecreditline_list_row" LANGUAGE sql STABLE AS $$

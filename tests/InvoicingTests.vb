@@ -1,0 +1,76 @@
+' Invoicing (issue 20) through the Silos its screens call (ClientPrice.Details, ClientInvoice_SalesOrder.Editor,
+' ClientInvoiceDebitLine/CreditLine editors, ClientInvoice_StatementApproved.Editor), against the program's own
+' database (DatabaseFixture).
+Imports GALROREN.Common.DAL
+Imports Xunit
+
+<Collection("database")>
+Public Class InvoicingTests
+
+  Private ReadOnly _db As DatabaseFixture
+
+  Public Sub New(db As DatabaseFixture)
+    _db = db
+  End Sub
+
+  Private Function Invoice(dal As AppDBService, clientInvoiceId As Integer) As DataRow
+    dal.ExpireAllCache()
+    Return dal.ClientInvoice.Get(clientInvoiceId).Data.Rows(0)
+  End Function
+
+  ''' <summary>
+  ''' A consignment order's checked-in assets are invoiced at the client price item in force on their check-in
+  ''' date (the older item is not); a debit and a credit line move the totals by their amounts, VAT follows;
+  ''' the approved statement takes no more lines.
+  ''' </summary>
+  <Fact>
+  Public Sub InvoiceOfAnOrderIsPricedFromThePriceItemsAndTotalsFollowDebitAndCreditLines()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Priced client")
+    CheckIn(dal, order.SalesOrderID, "INV-" & order.SalesOrderID, "INV-1", "INV-2", "INV-3")
+    Dim price = dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing)
+    Assert.True(price.Success, price.ErrorMessage)
+    Dim priceId = CInt(price.ReturnValue)
+    Assert.True(dal.ClientPriceItem.Save(8D, priceId, Nothing, Date.Today.AddYears(-2), Nothing, order.ClientID, 38, Nothing).Success)
+    Assert.True(dal.ClientPriceItem.Save(12.5D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, 38, Nothing).Success)
+
+    Dim added = dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing)
+    Assert.True(added.Success, added.ErrorMessage)
+    Assert.Equal(1, added.ReturnValue)
+    Dim invoiceId = CInt(OrdersData.Scalar(_db, "SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID))
+    Dim lines = dal.ClientInvoiceLine.Get(ClientInvoiceID:=invoiceId).Data.AsEnumerable()
+    Assert.Equal({12.5D, 12.5D, 12.5D}, lines.Select(Function(l) l.Field(Of Decimal)("ClientPrice")))
+    Dim vat = Invoice(dal, invoiceId).Field(Of Decimal)("VatRate") / 100
+    Assert.Equal(37.5D, Invoice(dal, invoiceId).Field(Of Decimal)("TotalPriceExcVAT"))
+
+    Assert.True(dal.ClientInvoiceDebitLine.Save(Nothing, invoiceId, "Extra handling", 5D, 2, Nothing).Success)
+    Assert.True(dal.ClientInvoiceCreditLine.Save(Nothing, invoiceId, "Goodwill", 3D, 1, Nothing, Nothing, Nothing).Success)
+    Assert.True(dal.ClientInvoice_CalcTotals.Execute(invoiceId).Success)
+    Dim totals = Invoice(dal, invoiceId)
+    Assert.Equal(44.5D, totals.Field(Of Decimal)("TotalPriceExcVAT"))
+    Assert.Equal(Math.Round(44.5D * vat, 2), totals.Field(Of Decimal)("TotalPriceVAT"))
+    Assert.Equal(44.5D + Math.Round(44.5D * vat, 2), totals.Field(Of Decimal)("TotalPriceIncVAT"))
+
+    Dim approved = dal.ClientInvoice_StatementApproved.Execute(invoiceId, 1, "Approved by email")
+    Assert.True(approved.Success, approved.ErrorMessage)
+    Assert.Equal("Statement Approved", Invoice(dal, invoiceId).Field(Of String)("InvoiceStatusName"))
+    Dim late = dal.ClientInvoiceDebitLine.Save(Nothing, invoiceId, "Too late", 1D, 1, Nothing)
+    Assert.False(late.Success)
+  End Sub
+
+  ''' <summary>A consignment order of a client without a client price is not invoiced: the procedure says why.</summary>
+  <Fact>
+  Public Sub InvoiceForAClientWithoutAPriceShowsTheProceduresMessage()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Unpriced client")
+    CheckIn(dal, order.SalesOrderID, "NP-" & order.SalesOrderID, "NOPRICE-1")
+
+    Dim added = dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing)
+
+    Assert.False(added.Success)
+    Assert.False(added.IsNotValidation)
+    Assert.Contains("Unpriced client has no Client Price", added.UserErrorMessage())
+    Assert.Equal(0L, CLng(OrdersData.Scalar(_db, "SELECT count(*) FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID)))
+  End Sub
+
+End Class

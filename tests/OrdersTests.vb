@@ -1,0 +1,189 @@
+' Consignment orders, destruction and dispatch (issue 19) through the Silos their screens call, against the
+' program's own database (DatabaseFixture): the consignment line import as ExcelImport_SalesOrderLine and
+' SalesOrderLineImport.Details run it, destruction approval to the signed certificate, and a dispatch order
+' from its assets to the dispatched load.
+Imports System.IO
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.Helpers
+Imports GALROREN.Common.Helpers.FileImportHelper
+Imports GALROREN.Common.Helpers.FileImportHelper.Model
+Imports Microsoft.Data.SqlClient
+Imports OfficeOpenXml
+Imports Xunit
+
+''' <summary>Rows the tests start from, made in plain SQL; the steps under test go through the Silos.</summary>
+Friend Module OrdersData
+
+  Friend Function Scalar(db As DatabaseFixture, sql As String, ParamArray values() As Object) As Object
+    Using conn As New SqlConnection($"Data Source=127.0.0.1,{db.Port};Initial Catalog={DatabaseFixture.Database};User ID={DatabaseFixture.UserName};Password={DatabaseFixture.Password};Encrypt=False"),
+          cmd As New SqlCommand(sql, conn)
+      conn.Open()
+      For i = 0 To values.Length - 1
+        cmd.Parameters.AddWithValue($"@p{i}", values(i))
+      Next
+      Return cmd.ExecuteScalar()
+    End Using
+  End Function
+
+  Friend Function OpenDataLayer(db As DatabaseFixture) As AppDBService
+    Dim dal = db.NewDataLayer()
+    Assert.True(dal.OpenConn($"127.0.0.1,{db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
+    Return dal
+  End Function
+
+  ''' <summary>A new client and a consignment order of it; returns (ClientID, SalesOrderID).</summary>
+  Friend Function NewOrder(db As DatabaseFixture, clientName As String) As (ClientID As Integer, SalesOrderID As Integer)
+    Dim clientId = CInt(Scalar(db, "INSERT INTO dbo.Client (ClientName) VALUES (@p0) RETURNING ClientID", clientName))
+    Dim orderId = CInt(Scalar(db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo) VALUES (@p0, @p0) RETURNING SalesOrderID", clientId))
+    Return (clientId, orderId)
+  End Function
+
+  ''' <summary>Checks the serial numbers in on the order (the check-in screen's procedure) into the cage given.</summary>
+  Friend Sub CheckIn(dal As AppDBService, salesOrderId As Integer, cage As String, ParamArray serials() As String)
+    For Each serial In serials
+      Dim r = dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=salesOrderId, AssetSerialNo:=serial, StockCageStockLocationName:=cage)
+      Assert.True(r.Success, r.ErrorMessage)
+    Next
+  End Sub
+
+End Module
+
+<Collection("database")>
+Public Class OrdersTests
+
+  Private ReadOnly _db As DatabaseFixture
+
+  Public Sub New(db As DatabaseFixture)
+    _db = db
+  End Sub
+
+  ''' <summary>
+  ''' The consignment line import: the workbook's rows are bulk-copied and validated; a row of an unknown asset
+  ''' type and a repeated serial number are invalid with their reasons, the valid rows are committed as the
+  ''' order's lines only once the invalid ones are discarded.
+  ''' </summary>
+  <Fact>
+  Public Sub ConsignmentLineImportSplitsValidFromInvalidRowsAndCommitsTheValidOnes()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Import client " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim typeName = CStr(Scalar(_db, "SELECT AssetTypeName FROM dbo.AssetType ORDER BY AssetTypeID LIMIT 1"))
+    Dim workbook = Path.Combine(Path.GetTempPath(), $"lines-{Guid.NewGuid():N}.xlsx")
+    Using package As New ExcelPackage(New FileInfo(workbook))
+      Dim sheet = package.Workbook.Worksheets.Add("Assets")
+      Dim rows = {({"Serial No *", "Suggested Owner", "Asset Type"}), ({"IMP-1", "", typeName}), ({"IMP-2", "", "No such type"}),
+                  ({"IMP-3", "", ""}), ({"IMP-3", "", ""})}
+      For r = 0 To rows.Length - 1
+        For c = 0 To 2
+          If rows(r)(c) <> "" Then sheet.Cells(r + 1, c + 1).Value = rows(r)(c)
+        Next
+      Next
+      package.Save()
+    End Using
+
+    ' As ExcelImport_SalesOrderLine.Editor's Import reads, stamps and stages the file.
+    Dim model As New ImportFileModel(workbook, Nothing, False, 1, 2)
+    model.AddColumn("RowNo", Nothing, GetType(Integer), Nothing, False)
+    model.AddColumn("AssetSerialNo", "Serial No *", GetType(String), 25, True)
+    model.AddColumn("SuggestedOwnerClientName", "Suggested Owner", GetType(String), 50, False)
+    model.AddColumn("AssetTypeName", "Asset Type", GetType(String), 25, False)
+    model.AddColumn("IsValid", Nothing, GetType(Boolean), Nothing, False)
+    model.AddColumn("ErrorMessage", Nothing, GetType(String), Nothing, False)
+    Dim helper As New ExcelImportHelper(model)
+    Dim read = helper.Import(Function(n, row) New SaveRowResult(Nothing, True))
+    Assert.True(read.IsSuccess, read.ErrorMessage)
+    helper.ImportData.Columns.Add("SalesOrderID", GetType(Integer))
+    For Each row As DataRow In helper.ImportData.Rows
+      row.SetField(Of Integer?)("SalesOrderID", order.SalesOrderID)
+    Next
+    Dim copied = helper.SQLBulkCopy("SalesOrderLineImport", Nothing)
+    Assert.True(copied.IsSuccess, copied.ErrorMessage)
+    Dim validated = dal.SalesOrderLineImport_Validate.Execute(order.SalesOrderID)
+    Assert.True(validated.Success, validated.ErrorMessage)
+
+    Dim valid = dal.SalesOrderLine_ValidImport.Get(order.SalesOrderID)
+    Dim invalid = dal.SalesOrderLine_InvalidImport.Get(order.SalesOrderID)
+    Assert.Equal({"IMP-1"}, valid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")))
+    Dim reasons = invalid.Data.AsEnumerable().ToDictionary(Function(r) r.Field(Of Integer)("RowNo"), Function(r) r.Field(Of String)("ErrorMessage"))
+    Assert.Equal({3, 4, 5}, reasons.Keys.OrderBy(Function(k) k))
+    Assert.Contains("Asset type 'No such type' does not exist", reasons(3))
+    Assert.Contains("more than once", reasons(4))
+
+    ' Invalid rows block the commit (the procedure's message), until they are discarded.
+    Dim refused = dal.SalesOrderLine_Commit.Execute(order.SalesOrderID)
+    Assert.False(refused.Success)
+    Assert.StartsWith("*All invalid rows", refused.ErrorMessage)
+    Assert.True(dal.SalesOrderLineImport_DeleteInvalid.Execute(order.SalesOrderID).Success)
+    Dim committed = dal.SalesOrderLine_Commit.Execute(order.SalesOrderID)
+    Assert.True(committed.Success, committed.ErrorMessage)
+    Assert.Equal("IMP-1", Scalar(_db, "SELECT string_agg(AssetSerialNo || '/' || AssetTypeName, ',') FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0", order.SalesOrderID).ToString().Split("/"c)(0))
+    Assert.Equal(typeName, Scalar(_db, "SELECT AssetTypeName FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0", order.SalesOrderID))
+    File.Delete(workbook)
+  End Sub
+
+  ''' <summary>
+  ''' Destruction: the order's assets are approved by the screen's filters, the batch destruction at their cage
+  ''' destroys them and makes one unsigned certificate, which signing marks Signed; destroying again finds
+  ''' nothing approved and says so.
+  ''' </summary>
+  <Fact>
+  Public Sub ApprovedAssetsAreDestroyedInBatchOnACertificateThatIsThenSigned()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Destruction client")
+    Dim cage = "DC-" & order.SalesOrderID
+    CheckIn(dal, order.SalesOrderID, cage, "DES-1", "DES-2")
+
+    Dim approved = dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today)
+    Assert.True(approved.Success, approved.ErrorMessage)
+    Assert.Equal(2, dal.SalesOrderLine_DestructionList.Get(Nothing, cage).Data.Rows.Count)
+
+    Dim destroyed = dal.SalesOrderLine_DestroyAll.Execute(Date.Today, cage, False)
+    Assert.True(destroyed.Success, destroyed.ErrorMessage)
+    Dim certificates = dal.DestructionCertificate_List.Get(ConsignmentClientID:=order.ClientID)
+    Dim certificate = Assert.Single(certificates.Data.AsEnumerable())
+    Assert.Equal(2, certificate.Field(Of Integer)("AssetQty"))
+    Assert.Equal("Unsigned", certificate.Field(Of String)("DestructionCertificateStatusName"))
+
+    Dim signed = dal.DestructionCertificate_Sign.Execute(Nothing, Nothing, Nothing, Nothing, Nothing, certificate.Field(Of Integer)("DestructionCertificateID"))
+    Assert.True(signed.Success, signed.ErrorMessage)
+    Assert.Equal(3, CInt(Scalar(_db, "SELECT DestructionCertificateStatusID FROM dbo.DestructionCertificate WHERE ConsignmentClientID = @p0", order.ClientID)))
+
+    Dim again = dal.SalesOrderLine_DestroyAll.Execute(Date.Today, cage, False)
+    Assert.False(again.Success)
+    Assert.Equal("*There are no assets approved for destruction here", again.ErrorMessage)
+  End Sub
+
+  ''' <summary>
+  ''' Dispatch: assets approved onto a dispatch order are picked by emptying their stock cage, the order is put
+  ''' on a dispatch load and the load is dispatched: the assets are Dispatched and the order complete.
+  ''' </summary>
+  <Fact>
+  Public Sub DispatchOrderAssetsArePickedLoadedAndDispatched()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Dispatch client")
+    ' A stock cage as the Stock Cages screen makes it, named C<id>.
+    Dim cage = "C" & CInt(Scalar(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID) VALUES (3) RETURNING StockLocationID"))
+    CheckIn(dal, order.SalesOrderID, cage, "DSP-1", "DSP-2")
+    Dim saved = dal.DispatchOrder.Save(Nothing, order.ClientID, Nothing, Nothing, order.ClientID, Nothing, Nothing, False, Nothing, False, Nothing)
+    Assert.True(saved.Success, saved.ErrorMessage)
+    Dim dispatchOrderId = CInt(saved.ReturnValue)
+    For Each lineId In {"DSP-1", "DSP-2"}.Select(Function(s) CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", s)))
+      Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
+    Next
+
+    Dim cageRow = dal.DispatchOrder_StockCageValidate.Get(dispatchOrderId, cage).Data.Rows(0)
+    Assert.True(cageRow.Field(Of Boolean)("IsWholeStockCage"))
+    Dim picked = dal.StockLocation_EmptyStockCage.Execute(cageRow.Field(Of Integer?)("StockCageStockLocationID"), dispatchOrderId)
+    Assert.True(picked.Success, picked.ErrorMessage)
+
+    Dim loadId = CInt(Scalar(_db, "INSERT INTO dbo.DispatchLoad (DriverName) VALUES ('Driver') RETURNING DispatchLoadID"))
+    Assert.True(dal.DispatchLoadOrder.Save(loadId, Nothing, dispatchOrderId, Nothing).Success)
+    Dim dispatched = dal.DispatchLoad_Dispatch.Execute(loadId)
+    Assert.True(dispatched.Success, dispatched.ErrorMessage)
+
+    Dim shown = dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0)
+    Assert.Equal(2, shown.Field(Of Integer)("DispatchedAssetCount"))
+    Assert.True(shown.Field(Of Boolean)("IsComplete"))
+    Assert.Equal(2L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0 AND AssetStatusID = 7 AND DispatchedDate IS NOT NULL", dispatchOrderId)))
+  End Sub
+
+End Class
