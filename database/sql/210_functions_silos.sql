@@ -1974,44 +1974,6 @@ RETURNS SETOF dbo."usp_getclient_dispatchtoclientbydispatchloadid_row" LANGUAGE 
     ORDER BY t."clientid"
 $$;
 
--- Silos/Client_ImportCount
-CREATE TYPE dbo."usp_getclient_importcount_row" AS ("clientassetimport_torvino_invalidcount" integer, "clientassetimport_torvino_validcount" integer, "clientid" integer, "clientname" text, "clientsimimeiimport_invalidcount" integer, "clientsimimeiimport_validcount" integer, "foreignassetactionimport_invalidcount" integer, "foreignassetactionimport_validcount" integer, "hasclientassetimport_torvino_invalidimport" boolean, "hasclientassetimport_torvino_validimport" boolean, "hasclientsimimeiimport" boolean, "hasclientsimimeiimport_invalidimport" boolean, "hasclientsimimeiimport_validimport" boolean, "hasforeignassetactionimport_invalidimport" boolean, "hasforeignassetactionimport_validimport" boolean, "hasnoclientassetimport_torvino" boolean, "hasnoclientsimimeiimport" boolean, "hasnoforeignassetactionimport" boolean, "hasnoundorepatassetactionimport" boolean, "hasundorepatassetactionimport_invalidimport" boolean, "hasundorepatassetactionimport_validimport" boolean, "undorepatassetactionimport_invalidcount" integer, "undorepatassetactionimport_validcount" integer, "destructionapprovalimport_invalidcount" integer, "destructionapprovalimport_validcount" integer, "hasdestructionapprovalimport_invalidimport" boolean, "hasdestructionapprovalimport_validimport" boolean, "hasnodestructionapprovalimport" boolean, "hasdestructionapprovalimport" boolean);
-CREATE FUNCTION dbo."usp_getclient_importcount"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclient_importcount_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientassetimport_torvino_invalidcount",
-           t."clientassetimport_torvino_validcount",
-           t."clientid",
-           t."clientname",
-           t."clientsimimeiimport_invalidcount",
-           t."clientsimimeiimport_validcount",
-           t."foreignassetactionimport_invalidcount",
-           t."foreignassetactionimport_validcount",
-           t."hasclientassetimport_torvino_invalidimport",
-           t."hasclientassetimport_torvino_validimport",
-           t."hasclientsimimeiimport",
-           t."hasclientsimimeiimport_invalidimport",
-           t."hasclientsimimeiimport_validimport",
-           t."hasforeignassetactionimport_invalidimport",
-           t."hasforeignassetactionimport_validimport",
-           t."hasnoclientassetimport_torvino",
-           t."hasnoclientsimimeiimport",
-           t."hasnoforeignassetactionimport",
-           t."hasnoundorepatassetactionimport",
-           t."hasundorepatassetactionimport_invalidimport",
-           t."hasundorepatassetactionimport_validimport",
-           t."undorepatassetactionimport_invalidcount",
-           t."undorepatassetactionimport_validcount",
-           t."destructionapprovalimport_invalidcount",
-           t."destructionapprovalimport_validcount",
-           t."hasdestructionapprovalimport_invalidimport",
-           t."hasdestructionapprovalimport_validimport",
-           t."hasnodestructionapprovalimport",
-           t."hasdestructionapprovalimport"
-    FROM dbo."client" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."clientid"
-$$;
-
 -- Silos/Client_List
 CREATE TYPE dbo."usp_getclient_list_row" AS ("clientid" integer, "clientname" text, "clienttypeid" integer, "isactive" boolean, "keycontactname" text, "isinstaller" boolean, "isowner" boolean, "clientref" text, "hasactiveconfirmedservicecontract" boolean, "ismanufacturer" boolean, "isother" boolean, "trafficlightid" integer);
 CREATE FUNCTION dbo."usp_getclient_list"("clienttypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "isinstaller" boolean DEFAULT NULL, "isowner" boolean DEFAULT NULL, "hasactiveconfirmedservicecontract" boolean DEFAULT NULL, "ismanufacturer" boolean DEFAULT NULL, "isother" boolean DEFAULT NULL)
@@ -2425,42 +2387,6 @@ BEGIN
     DELETE FROM dbo."clientinvoice" t WHERE t."clientinvoiceid" = $1;
 END $$;
 
--- Silos/ClientInvoice_AddInvoiceGroup
-CREATE FUNCTION dbo."usp_processclientinvoice_addinvoicegroup"(INOUT "clientinvoicecount" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."clientinvoice" AS t ("clientinvoicegroupid") VALUES ($2);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_AddInvoiceGroup', NULL, '@ClientInvoiceCount=' || coalesce($1::text, 'NULL') || ', ' || '@ClientInvoiceGroupID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_AddManual
-CREATE FUNCTION dbo."usp_processclientinvoice_addmanual"("clientid" integer DEFAULT NULL, INOUT "clientinvoiceid" integer DEFAULT NULL, "clientporef" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."clientinvoice" AS t ("clientid", "clientporef") VALUES ($1, $3) RETURNING t."clientinvoiceid" INTO "usp_processclientinvoice_addmanual"."clientinvoiceid";
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_AddManual', "usp_processclientinvoice_addmanual"."clientinvoiceid", '@ClientID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientInvoiceID=' || coalesce($2::text, 'NULL') || ', ' || '@ClientPORef=' || coalesce($3::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_AddSeparate
-CREATE FUNCTION dbo."usp_processclientinvoice_addseparate"("salesorderid" integer DEFAULT NULL, INOUT "clientinvoicecount" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."clientinvoice" AS t ("salesorderid") VALUES ($1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_AddSeparate', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientInvoiceCount=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_CalcTotals
-CREATE FUNCTION dbo."usp_processclientinvoice_calctotals"("clientinvoiceid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL, "isovernight" boolean DEFAULT NULL, "webuid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."clientinvoice" AS t SET "webuid" = coalesce($4, t."webuid") WHERE t."clientinvoiceid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_CalcTotals', "usp_processclientinvoice_calctotals"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($2::text, 'NULL') || ', ' || '@IsOvernight=' || coalesce($3::text, 'NULL') || ', ' || '@WebUID=' || coalesce($4::text, 'NULL'));
-END $$;
-
 -- Silos/ClientInvoice_EmailList
 CREATE TYPE dbo."usp_getclientinvoice_emaillist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "invoiceref" text, "isemailinvoice" boolean);
 CREATE FUNCTION dbo."usp_getclientinvoice_emaillist"()
@@ -2588,35 +2514,6 @@ RETURNS SETOF dbo."usp_getclientinvoice_search_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."clientinvoiceid"
 $$;
 
--- Silos/ClientInvoice_StatementApproved
-CREATE FUNCTION dbo."usp_processclientinvoice_statementapproved"(INOUT "clientinvoiceid" integer DEFAULT NULL, "approvalmethodid" integer DEFAULT NULL, "approvalnotes" text DEFAULT NULL, "statementapprovedbycontactid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."clientinvoice" AS t ("approvalmethodid", "approvalnotes", "statementapprovedbycontactid", "webuid") VALUES ($2, $3, $4, $5) RETURNING t."clientinvoiceid" INTO "usp_processclientinvoice_statementapproved"."clientinvoiceid";
-    ELSE
-        UPDATE dbo."clientinvoice" AS t SET "approvalmethodid" = coalesce($2, t."approvalmethodid"), "approvalnotes" = coalesce($3, t."approvalnotes"), "statementapprovedbycontactid" = coalesce($4, t."statementapprovedbycontactid"), "webuid" = coalesce($5, t."webuid") WHERE t."clientinvoiceid" = $1;
-    END IF;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_StatementApproved', "usp_processclientinvoice_statementapproved"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL') || ', ' || '@ApprovalMethodID=' || coalesce($2::text, 'NULL') || ', ' || '@ApprovalNotes=' || coalesce($3::text, 'NULL') || ', ' || '@StatementApprovedByContactID=' || coalesce($4::text, 'NULL') || ', ' || '@WebUID=' || coalesce($5::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_StatementCancelled
-CREATE FUNCTION dbo."usp_processclientinvoice_statementcancelled"(INOUT "clientinvoiceid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_StatementCancelled', "usp_processclientinvoice_statementcancelled"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_StatementConfirmed
-CREATE FUNCTION dbo."usp_processclientinvoice_statementconfirmed"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_StatementConfirmed', "usp_processclientinvoice_statementconfirmed"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/ClientInvoice_StatementWebList
 CREATE TYPE dbo."usp_getclientinvoice_statementweblist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "fromdate" date, "invoicefrequencyname" text, "invoiceref" text, "invoicestatusid" integer, "invoicestatusname" text, "invoicetypeid" integer, "invoicetypename" text, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer);
 CREATE FUNCTION dbo."usp_getclientinvoice_statementweblist"("statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "invoicestatusid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL)
@@ -2713,44 +2610,6 @@ RETURNS SETOF dbo."usp_getclientinvoicecreditline_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."clientinvoicecreditlineid"
 $$;
 
--- Silos/ClientInvoiceCreditLine
-CREATE FUNCTION dbo."usp_saveclientinvoicecreditline"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."clientinvoicecreditline" DEFAULT VALUES;
-END $$;
-
--- Silos/ClientInvoiceCreditLine
-CREATE FUNCTION dbo."usp_deleteclientinvoicecreditline"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    NULL;  -- nothing the tables hold matches its parameters
-END $$;
-
--- Silos/ClientInvoiceCreditLine_List
-CREATE TYPE dbo."usp_getclientinvoicecreditline_list_row" AS ("clientinvoicecreditlineid" integer, "clientinvoiceid" integer, "invoicelineno" text, "itemprice" numeric, "itemqty" integer, "linepriceexcvat" numeric, "ncrref" text, "linetypename" text, "shortdescription" text, "statementversionno" integer, "trafficlightid" integer, "relatedclientinvoicesummarylineno" text, "isfutureversion" boolean, "clientid" integer);
-CREATE FUNCTION dbo."usp_getclientinvoicecreditline_list"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicecreditline_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoicecreditlineid",
-           t."clientinvoiceid",
-           t."invoicelineno",
-           t."itemprice",
-           t."itemqty",
-           t."linepriceexcvat",
-           t."ncrref",
-           t."linetypename",
-           t."shortdescription",
-           t."statementversionno",
-           t."trafficlightid",
-           t."relatedclientinvoicesummarylineno",
-           t."isfutureversion",
-           t."clientid"
-    FROM dbo."clientinvoicecreditline" t
-    ORDER BY t."clientinvoicecreditlineid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceDebitLine
 -- ----------------------------------------------------------------------------------------------------
@@ -2772,26 +2631,6 @@ RETURNS SETOF dbo."usp_getclientinvoicedebitline_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."clientinvoicedebitlineid" = $1)
     ORDER BY t."clientinvoicedebitlineid"
 $$;
-
--- Silos/ClientInvoiceDebitLine
-CREATE FUNCTION dbo."usp_saveclientinvoicedebitline"(INOUT "clientinvoicedebitlineid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "description" text DEFAULT NULL, "itemprice" numeric DEFAULT NULL, "itemqty" integer DEFAULT NULL, "debitcreditinvoicelinetypeid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."clientinvoicedebitline" AS t ("clientinvoiceid", "description", "itemprice", "itemqty", "debitcreditinvoicelinetypeid") VALUES ($2, $3, $4, $5, $6) RETURNING t."clientinvoicedebitlineid" INTO "usp_saveclientinvoicedebitline"."clientinvoicedebitlineid";
-    ELSE
-        UPDATE dbo."clientinvoicedebitline" AS t SET "clientinvoiceid" = $2, "description" = $3, "itemprice" = $4, "itemqty" = $5, "debitcreditinvoicelinetypeid" = $6 WHERE t."clientinvoicedebitlineid" = $1;
-    END IF;
-END $$;
-
--- Silos/ClientInvoiceDebitLine
-CREATE FUNCTION dbo."usp_deleteclientinvoicedebitline"("clientinvoicedebitlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."clientinvoicedebitline" t WHERE t."clientinvoicedebitlineid" = $1;
-END $$;
 
 -- Silos/ClientInvoiceDebitLine_List
 CREATE TYPE dbo."usp_getclientinvoicedebitline_list_row" AS ("clientinvoicedebitlineid" integer, "clientinvoiceid" integer, "invoicelineno" text, "itemprice" numeric, "itemqty" integer, "linepriceexcvat" numeric, "linetypename" text, "shortdescription" text, "statementversionno" integer, "trafficlightid" integer, "isfutureversion" boolean, "clientid" integer);
@@ -3000,70 +2839,6 @@ $$;
 -- ClientInvoiceLine
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientInvoiceLine
-CREATE TYPE dbo."usp_getclientinvoiceline_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoicelineid" integer, "clientname" text, "clientpriceid" integer, "clientpriceref" text, "compositeenddate" date, "compositestartdate" date, "dispatchloadid" integer, "dispatchorderno" integer, "failurecode" text, "fromdate" date, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "noofdays" integer, "processeddate" date, "processeddatetime" timestamp, "salesorderid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemname" text, "smartmetergroupid" integer, "smartmetergroupname" text, "todate" date, "trafficlightid" integer, "certificateno" integer, "dispatchloadno" integer, "stocklocationname" text, "isassetactivity" boolean, "isassetstorage" boolean, "isallresortandpalletisation" boolean, "clientinvoiceid" integer, "destructioncertificateid" integer, "stocktakeref" text, "hasclientinvoiceid" integer, "istransportinboundcostplusbasis" boolean, "istransportoutboundcostplusbasis" boolean, "invoiceref" text, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text, "istonnedestroyed" boolean, "hasclientprice" boolean, "hasnoclientprice" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text);
-CREATE FUNCTION dbo."usp_getclientinvoiceline"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "processeddate" date DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "certificateno" integer DEFAULT NULL, "dispatchloadno" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL, "hasclientprice" boolean DEFAULT NULL, "hasnoclientprice" boolean DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           t."clientinvoicelineid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."clientpriceid",
-           t."clientpriceref",
-           t."compositeenddate",
-           t."compositestartdate",
-           t."dispatchloadid",
-           t."dispatchorderno",
-           t."failurecode",
-           t."fromdate",
-           t."hazardgroupid",
-           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."noofdays",
-           t."processeddate",
-           t."processeddatetime",
-           t."salesorderid",
-           t."salesorderno",
-           t."servicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."serviceitemname",
-           t."smartmetergroupid",
-           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
-           t."todate",
-           t."trafficlightid",
-           t."certificateno",
-           t."dispatchloadno",
-           t."stocklocationname",
-           t."isassetactivity",
-           t."isassetstorage",
-           t."isallresortandpalletisation",
-           t."clientinvoiceid",
-           t."destructioncertificateid",
-           t."stocktakeref",
-           t."hasclientinvoiceid",
-           t."istransportinboundcostplusbasis",
-           t."istransportoutboundcostplusbasis",
-           t."invoiceref",
-           t."hazardousbatteryconsignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
-           t."clientinvoicelinestatusname",
-           t."istonnedestroyed",
-           t."hasclientprice",
-           t."hasnoclientprice",
-           t."clientinvoicegroupid",
-           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid")
-    FROM dbo."clientinvoiceline" t
-    WHERE ($16 IS NULL OR t."clientinvoiceid" = $16)
-    ORDER BY t."clientinvoicelineid"
-$$;
-
 -- Silos/ClientInvoiceLine_AssetActivity
 CREATE TYPE dbo."usp_getclientinvoiceline_assetactivity_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "clientinvoiceid" integer, "dispatchorderno" integer, "failurecategoryname" text, "hazardgroupname" text, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer, "servicecontractname" text, "serviceitemfullname" text, "smartmetergroupname" text, "clientprice" numeric, "certificatenotext" text);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_assetactivity"("clientinvoiceid" integer DEFAULT NULL)
@@ -3151,14 +2926,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_clientinvoicesummary_row" LANGUAGE s
     WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
     ORDER BY t."clientinvoicelineid"
 $$;
-
--- Silos/ClientInvoiceLine_ClientPriceRefresh
-CREATE FUNCTION dbo."usp_processclientinvoiceline_clientpricerefresh"("clientinvoiceid" integer DEFAULT NULL, "ispricerefreshreq" boolean DEFAULT NULL, "isovernight" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_ClientPriceRefresh', NULL, '@ClientInvoiceID=' || coalesce($1::text, 'NULL') || ', ' || '@IsPriceRefreshReq=' || coalesce($2::text, 'NULL') || ', ' || '@IsOvernight=' || coalesce($3::text, 'NULL'));
-END $$;
 
 -- Silos/ClientInvoiceLine_CostPlusTransport
 CREATE TYPE dbo."usp_getclientinvoiceline_costplustransport_row" AS ("clientinvoiceid" integer, "dispatchloadno" integer, "dispatchorderno" integer, "invoicelinetypename" text, "itemcost" numeric, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer);
@@ -3401,14 +3168,6 @@ RETURNS SETOF dbo."usp_getclientinvoicenominalbreakdown_row" LANGUAGE sql STABLE
     ORDER BY t."clientinvoicenominalbreakdownid"
 $$;
 
--- Silos/ClientInvoiceNominalBreakdown_Refresh
-CREATE FUNCTION dbo."usp_processclientinvoicenominalbreakdown_refresh"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceNominalBreakdown_Refresh', NULL, '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceQuery
 -- ----------------------------------------------------------------------------------------------------
@@ -3533,27 +3292,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceSummaryLine
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientInvoiceSummaryLine
-CREATE TYPE dbo."usp_getclientinvoicesummaryline_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoiceid" integer, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "invoicelineno" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "totalpriceexcvat" numeric, "trafficlightid" integer, "clientinvoicelinestatusname" text);
-CREATE FUNCTION dbo."usp_getclientinvoicesummaryline"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicesummaryline_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           t."clientinvoiceid",
-           t."hazardousbatteryconsignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
-           t."invoicelineno",
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."totalpriceexcvat",
-           t."trafficlightid",
-           t."clientinvoicelinestatusname"
-    FROM dbo."clientinvoicesummaryline" t
-    ORDER BY t."clientinvoicesummarylineid"
-$$;
 
 -- Silos/ClientInvoiceSummaryLine_FullList
 CREATE TYPE dbo."usp_getclientinvoicesummaryline_fulllist_row" AS ("clientinvoiceid" integer, "description" text, "invoicelineno" text, "invoicelinetypename" text, "itemprice" numeric, "itemqty" integer, "totalpriceexcvat" numeric);
@@ -3782,14 +3520,6 @@ RETURNS SETOF dbo."usp_getclientpriceitem_futurepricecount_row" LANGUAGE sql STA
       AND ($4 IS NULL OR t."invoicelinetypeid" = $4)
     ORDER BY t."clientpriceitemid"
 $$;
-
--- Silos/ClientPriceItem_Increment
-CREATE FUNCTION dbo."usp_processclientpriceitem_increment"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "clientpriceitemcount" integer DEFAULT NULL, "fromdate" date DEFAULT NULL, "incrementamt" numeric DEFAULT NULL, "incrementpercent" numeric DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientPriceItem_Increment', NULL, '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientID=' || coalesce($2::text, 'NULL') || ', ' || '@ClientPriceItemCount=' || coalesce($3::text, 'NULL') || ', ' || '@FromDate=' || coalesce($4::text, 'NULL') || ', ' || '@IncrementAmt=' || coalesce($5::text, 'NULL') || ', ' || '@IncrementPercent=' || coalesce($6::text, 'NULL') || ', ' || '@InvoiceLineTypeID=' || coalesce($7::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientPriceReview
@@ -5014,71 +4744,9 @@ END $$;
 -- DestructionApprovalImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/DestructionApprovalImport_Delete
-CREATE FUNCTION dbo."usp_processdestructionapprovalimport_delete"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."destructionapprovalimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."consignmentclientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApprovalImport_Delete', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DestructionApprovalImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processdestructionapprovalimport_deleteinvalid"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."destructionapprovalimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."consignmentclientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApprovalImport_DeleteInvalid', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DestructionApprovalImport_Validate
-CREATE FUNCTION dbo."usp_processdestructionapprovalimport_validate"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApprovalImport_Validate', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- DestructionApproval
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/DestructionApproval_Commit
-CREATE FUNCTION dbo."usp_processdestructionapproval_commit"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionApproval_Commit', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DestructionApproval_InvalidImport
-CREATE TYPE dbo."usp_getdestructionapproval_invalidimport_row" AS ("assetserialno" text, "consignmentclientid" integer, "destructionapprovalimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
-CREATE FUNCTION dbo."usp_getdestructionapproval_invalidimport"("consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdestructionapproval_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."consignmentclientid",
-           t."destructionapprovalimportid",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage"
-    FROM dbo."destructionapproval" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."destructionapprovalid"
-$$;
-
--- Silos/DestructionApproval_ValidImport
-CREATE TYPE dbo."usp_getdestructionapproval_validimport_row" AS ("assetserialno" text, "consignmentclientid" integer, "destructionapprovalimportid" integer, "rowno" integer);
-CREATE FUNCTION dbo."usp_getdestructionapproval_validimport"("consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdestructionapproval_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."consignmentclientid",
-           t."destructionapprovalimportid",
-           t."rowno"
-    FROM dbo."destructionapproval" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."destructionapprovalid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- DestructionCertificate
@@ -5163,39 +4831,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionCertificate_Generate', NULL, NULL);
-END $$;
-
--- Silos/DestructionCertificate_List
-CREATE TYPE dbo."usp_getdestructioncertificate_list_row" AS ("assetqty" integer, "assettypeid" integer, "assettypename" text, "certificatenotext" text, "consignmentclientid" integer, "consignmentclientname" text, "destroyeddate" date, "destructioncertificateid" integer, "weight" numeric, "signedtext" text, "trafficlightid" integer, "destructioncertificatestatusname" text, "destructioncertificatestatusid" integer, "salesorderno" integer);
-CREATE FUNCTION dbo."usp_getdestructioncertificate_list"("dbsearchtext" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "destroyeddatefrom" date DEFAULT NULL, "destroyeddateto" date DEFAULT NULL, "destructioncertificatestatusid" integer DEFAULT NULL, "salesorderno" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdestructioncertificate_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetqty",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."certificatenotext",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."destroyeddate",
-           t."destructioncertificateid",
-           t."weight",
-           t."signedtext",
-           t."trafficlightid",
-           (SELECT x."destructioncertificatestatusname" FROM dbo."destructioncertificatestatus" x WHERE x."destructioncertificatestatusid" = t."destructioncertificatestatusid"),
-           t."destructioncertificatestatusid",
-           t."salesorderno"
-    FROM dbo."destructioncertificate" t
-    WHERE ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."consignmentclientid" = $3)
-    ORDER BY t."destructioncertificateid"
-$$;
-
--- Silos/DestructionCertificate_Sign
-CREATE FUNCTION dbo."usp_processdestructioncertificate_sign"("assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "destructioncertificateid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."destructioncertificate" AS t SET "assettypeid" = coalesce($1, t."assettypeid"), "consignmentclientid" = coalesce($2, t."consignmentclientid") WHERE t."destructioncertificateid" = $4;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionCertificate_Sign', "usp_processdestructioncertificate_sign"."destructioncertificateid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($2::text, 'NULL') || ', ' || '@DBSearchText=' || coalesce($3::text, 'NULL') || ', ' || '@DestructionCertificateID=' || coalesce($4::text, 'NULL'));
 END $$;
 
 -- Silos/DestructionCertificate_WebList
@@ -5294,22 +4929,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo."dispatchload" DEFAULT VALUES;
-END $$;
-
--- Silos/DispatchLoad_Cancel
-CREATE FUNCTION dbo."usp_processdispatchload_cancel"("dispatchloadid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchLoad_Cancel', "usp_processdispatchload_cancel"."dispatchloadid", '@DispatchLoadID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DispatchLoad_Dispatch
-CREATE FUNCTION dbo."usp_processdispatchload_dispatch"("dispatchloadid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchLoad_Dispatch', "usp_processdispatchload_dispatch"."dispatchloadid", '@DispatchLoadID=' || coalesce($1::text, 'NULL'));
 END $$;
 
 -- Silos/DispatchLoad_SimpleList
@@ -5458,14 +5077,6 @@ BEGIN
     END IF;
 END $$;
 
--- Silos/DispatchOrder_AvailableToProcess
-CREATE FUNCTION dbo."usp_processdispatchorder_availabletoprocess"("dispatchorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_AvailableToProcess', "usp_processdispatchorder_availabletoprocess"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/DispatchOrder_ByDispatchLoadID
 CREATE TYPE dbo."usp_getdispatchorder_bydispatchloadid_row" AS ("dispatchorderid" integer, "isallassetsdispatched" boolean, "issingle" boolean, "dispatchloadid" integer, "dispatchorderfullname" text);
 CREATE FUNCTION dbo."usp_getdispatchorder_bydispatchloadid"("dispatchloadid" integer DEFAULT NULL)
@@ -5478,30 +5089,6 @@ RETURNS SETOF dbo."usp_getdispatchorder_bydispatchloadid_row" LANGUAGE sql STABL
     FROM dbo."dispatchorder" t
     ORDER BY t."dispatchorderid"
 $$;
-
--- Silos/DispatchOrder_CalcTotals
-CREATE FUNCTION dbo."usp_processdispatchorder_calctotals"("dispatchorderid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_CalcTotals', "usp_processdispatchorder_calctotals"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/DispatchOrder_Cancel
-CREATE FUNCTION dbo."usp_processdispatchorder_cancel"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_Cancel', NULL, NULL);
-END $$;
-
--- Silos/DispatchOrder_Complete
-CREATE FUNCTION dbo."usp_processdispatchorder_complete"("dispatchorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_Complete', "usp_processdispatchorder_complete"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
 
 -- Silos/DispatchOrder_DispatchList, DispatchOrder_InvalidImport
 CREATE TYPE dbo."usp_getdispatchorder_dispatchlist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "dispatcheddate" date, "dispatchedfromstockcagestocklocationcount" integer, "dispatchorderid" integer, "dispatchordertypename" text, "salesorderlinecount" integer, "trafficlightid" integer, "dispatchtoclientname" text, "dispatchordernotext" text, "hasnonzerotransportcostdispatchloadorder" boolean, "assetserialno" text, "dispatchorderimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
@@ -5526,21 +5113,6 @@ RETURNS SETOF dbo."usp_getdispatchorder_dispatchlist_row" LANGUAGE sql STABLE AS
     FROM dbo."dispatchorder" t
     WHERE ($3 IS NULL OR t."consignmentclientid" = $3)
       AND ($5 IS NULL OR t."dispatchorderid" = $5)
-    ORDER BY t."dispatchorderid"
-$$;
-
--- Silos/DispatchOrder_InvalidImport
-CREATE TYPE dbo."usp_getdispatchorder_invalidimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "dispatchorderimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
-CREATE FUNCTION dbo."usp_getdispatchorder_invalidimport"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."dispatchorderid",
-           t."dispatchorderimportid",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage"
-    FROM dbo."dispatchorder" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
     ORDER BY t."dispatchorderid"
 $$;
 
@@ -5609,39 +5181,6 @@ RETURNS SETOF dbo."usp_getdispatchorder_simplelist_row" LANGUAGE sql STABLE AS $
            t."dispatchloadid"
     FROM dbo."dispatchorder" t
     WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."dispatchorderid"
-$$;
-
--- Silos/DispatchOrder_StockCageValidate
-CREATE TYPE dbo."usp_getdispatchorder_stockcagevalidate_row" AS ("isactive" boolean, "iswholestockcage" boolean, "dispatchorderid" integer, "hasdispatchorderstocklocation" boolean, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "locationid" integer, "locationname" text, "pickedmovementcount" integer, "totalassetcount" integer, "isempty" boolean);
-CREATE FUNCTION dbo."usp_getdispatchorder_stockcagevalidate"("dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_stockcagevalidate_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isactive",
-           t."iswholestockcage",
-           t."dispatchorderid",
-           t."hasdispatchorderstocklocation",
-           t."stockcagestocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."pickedmovementcount",
-           t."totalassetcount",
-           t."isempty"
-    FROM dbo."dispatchorder" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
-    ORDER BY t."dispatchorderid"
-$$;
-
--- Silos/DispatchOrder_ValidImport
-CREATE TYPE dbo."usp_getdispatchorder_validimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "dispatchorderimportid" integer, "rowno" integer);
-CREATE FUNCTION dbo."usp_getdispatchorder_validimport"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."dispatchorderid",
-           t."dispatchorderimportid",
-           t."rowno"
-    FROM dbo."dispatchorder" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
     ORDER BY t."dispatchorderid"
 $$;
 
@@ -5752,40 +5291,6 @@ END $$;
 -- DispatchOrderImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/DispatchOrderImport_Commit
-CREATE FUNCTION dbo."usp_processdispatchorderimport_commit"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_Commit', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DispatchOrderImport_Delete
-CREATE FUNCTION dbo."usp_processdispatchorderimport_delete"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."dispatchorderimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."dispatchorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_Delete', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DispatchOrderImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processdispatchorderimport_deleteinvalid"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."dispatchorderimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."dispatchorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_DeleteInvalid', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DispatchOrderImport_Validate
-CREATE FUNCTION dbo."usp_processdispatchorderimport_validate"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrderImport_Validate', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- DispatchOrderPriority
 -- ----------------------------------------------------------------------------------------------------
@@ -5817,13 +5322,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- DispatchOrderStockLocation
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/DispatchOrderStockLocation_LayerList
-CREATE FUNCTION dbo."usp_getdispatchorderstocklocation_layerlist"("dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."dispatchorderstocklocation" LANGUAGE sql STABLE AS $$
-    SELECT t.* FROM dbo."dispatchorderstocklocation" t
-    ORDER BY t."dispatchorderstocklocationid"
-$$;
 
 -- Silos/DispatchOrderStockLocation_List
 CREATE TYPE dbo."usp_getdispatchorderstocklocation_list_row" AS ("availabletoprocessdate" date, "consignmentclientname" text, "dispatchorderassetcount" integer, "dispatchorderid" integer, "dispatchordernotext" text, "dispatchorderpriorityid" integer, "handlingunitstocklocationname" text, "locationid" integer, "priorityname" text, "stockcagestocklocationname" text, "stocklocationid" integer, "stocklocationstocklocationid" integer, "trafficlightid" integer);
@@ -5864,31 +5362,6 @@ RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" LANG
            t."trafficlightid",
            t."alldispatchorderassetcount",
            t."stocklocationstocklocationid"
-    FROM dbo."dispatchorderstocklocation" t
-    ORDER BY t."dispatchorderstocklocationid"
-$$;
-
--- Silos/DispatchOrderStockLocation_StockCageList
-CREATE TYPE dbo."usp_getdispatchorderstocklocation_stockcagelist_row" AS ("anotherdispatchorderassetcount" integer, "currentdispatchorderassetcount" integer, "dispatchorderid" integer, "handlingunitstocklocationname" text, "hascurrentdispatchorderasset" boolean, "isavailabletoprocess" boolean, "iswholestockcage" boolean, "locationid" integer, "locationname" text, "nodispatchorderassetcount" integer, "pickedmovementcount" integer, "stockcagelayercount" integer, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocklocationstocklocationname" text, "totalassetcount" integer, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getdispatchorderstocklocation_stockcagelist"("dispatchorderid" integer DEFAULT NULL, "hascurrentdispatchorderasset" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."anotherdispatchorderassetcount",
-           t."currentdispatchorderassetcount",
-           t."dispatchorderid",
-           t."handlingunitstocklocationname",
-           t."hascurrentdispatchorderasset",
-           t."isavailabletoprocess",
-           t."iswholestockcage",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."nodispatchorderassetcount",
-           t."pickedmovementcount",
-           t."stockcagelayercount",
-           t."stockcagestocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."totalassetcount",
-           t."trafficlightid"
     FROM dbo."dispatchorderstocklocation" t
     ORDER BY t."dispatchorderstocklocationid"
 $$;
@@ -8421,30 +7894,12 @@ RETURNS SETOF dbo."usp_getsalesorderline_additionalasset_reportlist_row" LANGUAG
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_ApproveAllForDestruction
-CREATE FUNCTION dbo."usp_processsalesorderline_approveallfordestruction"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "destructionapproveddate" date DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "assetmodelid" = coalesce($1, t."assetmodelid"), "assetserialno" = coalesce($2, t."assetserialno"), "assetstatusid" = coalesce($3, t."assetstatusid"), "assettypeid" = coalesce($4, t."assettypeid"), "consignmentclientid" = coalesce($5, t."consignmentclientid"), "filterassetmatchtypeid" = coalesce($6, t."filterassetmatchtypeid"), "locationid" = coalesce($7, t."locationid"), "manufacturerid" = coalesce($8, t."manufacturerid"), "salesorderid" = coalesce($9, t."salesorderid"), "stockcagestocklocationname" = coalesce($10, t."stockcagestocklocationname"), "servicecontractid" = coalesce($11, t."servicecontractid"), "destructionapproveddate" = coalesce($12, t."destructionapproveddate"), "handlingunitstocklocationname" = coalesce($14, t."handlingunitstocklocationname"), "criticalfailurecategoryid" = coalesce($15, t."criticalfailurecategoryid"), "compositeownerclientid" = coalesce($16, t."compositeownerclientid") WHERE t."salesorderlineid" = $13;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveAllForDestruction', "usp_processsalesorderline_approveallfordestruction"."salesorderlineid", '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetStatusID=' || coalesce($3::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($4::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($5::text, 'NULL') || ', ' || '@FilterAssetMatchTypeID=' || coalesce($6::text, 'NULL') || ', ' || '@LocationID=' || coalesce($7::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($8::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($9::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($10::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($11::text, 'NULL') || ', ' || '@DestructionApprovedDate=' || coalesce($12::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($13::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($14::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($15::text, 'NULL') || ', ' || '@CompositeOwnerClientID=' || coalesce($16::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_ApproveAllForDispatch
 CREATE FUNCTION dbo."usp_processsalesorderline_approveallfordispatch"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveAllForDispatch', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@FailureCategoryID=' || coalesce($6::text, 'NULL') || ', ' || '@FilterAssetMatchTypeID=' || coalesce($7::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($8::text, 'NULL') || ', ' || '@IsInStorage=' || coalesce($9::text, 'NULL') || ', ' || '@IsNotInStorage=' || coalesce($10::text, 'NULL') || ', ' || '@LocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($12::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($13::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($14::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($15::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($16::text, 'NULL') || ', ' || '@IsRepatriation=' || coalesce($17::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($18::text, 'NULL') || ', ' || '@ReturnReasonID=' || coalesce($19::text, 'NULL') || ', ' || '@ModelGroupID=' || coalesce($20::text, 'NULL') || ', ' || '@WorkflowTypeID=' || coalesce($21::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($22::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_ApproveDispatch
-CREATE FUNCTION dbo."usp_processsalesorderline_approvedispatch"("salesorderlineid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "dispatchorderid" = coalesce($2, t."dispatchorderid"), "undo" = coalesce($3, false) WHERE t."salesorderlineid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveDispatch', "usp_processsalesorderline_approvedispatch"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL') || ', ' || '@Undo=' || coalesce($3::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrderLine_AssetMatchTypeID
@@ -8901,14 +8356,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearLastRepatAssetDecisionByUID', NULL, NULL);
 END $$;
 
--- Silos/SalesOrderLine_Commit
-CREATE FUNCTION dbo."usp_processsalesorderline_commit"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_Commit', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_ConveyorList
 CREATE TYPE dbo."usp_getsalesorderline_conveyorlist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "servicecontractname" text, "trafficlightid" integer, "salesorderlineid" integer, "deliverypalletstocklocationname" text, "checkedindatetime" timestamp, "assetid" integer, "conveyorstocklocationname" text, "modelgroupname" text, "compositeownerclientname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_conveyorlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)
@@ -8951,23 +8398,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DeleteIncorrectCheckIn', NULL, '@AssetSerialNo=' || coalesce($1::text, 'NULL') || ', ' || '@IsDeleteAsset=' || coalesce($2::text, 'NULL') || ', ' || '@IsDeleteProcessedAssetServiceItem=' || coalesce($3::text, 'NULL') || ', ' || '@SalesOrderNo=' || coalesce($4::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrderLine_Destroy
-CREATE FUNCTION dbo."usp_processsalesorderline_destroy"("salesorderlineid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "isignoredestructionlocked" boolean DEFAULT NULL, "simimeino" text DEFAULT NULL, "simrecoveredynanswerid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "undo" = coalesce($2, false), "stockcagestocklocationname" = coalesce($3, t."stockcagestocklocationname"), "simimeino" = coalesce($5, t."simimeino"), "simrecoveredynanswerid" = coalesce($6, t."simrecoveredynanswerid") WHERE t."salesorderlineid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_Destroy', "usp_processsalesorderline_destroy"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@IsIgnoreDestructionLocked=' || coalesce($4::text, 'NULL') || ', ' || '@SIMIMEINo=' || coalesce($5::text, 'NULL') || ', ' || '@SIMRecoveredYNAnswerID=' || coalesce($6::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_DestroyAll
-CREATE FUNCTION dbo."usp_processsalesorderline_destroyall"("destroyeddate" date DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "ismarkasinactive" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DestroyAll', NULL, '@DestroyedDate=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@IsMarkAsInactive=' || coalesce($3::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_Destroyed_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_destroyed_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_destroyed_reportlist"("salesorderid" integer DEFAULT NULL)
@@ -8977,65 +8407,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_destroyed_reportlist_row" LANGUAGE sql 
            t."totalassetcount"
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_DestructionApprovalList
-CREATE TYPE dbo."usp_getsalesorderline_destructionapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "weighbridgeticketname" text, "assetmodelname" text, "manufacturername" text, "manufacturerid" integer, "locationid" integer, "badgeclientname" text, "labelclientname" text, "filterassetmatchtypeid" integer, "assetmatchtypename" text, "isinstorage" boolean, "stockcagestocklocationname" text, "servicecontractfullname" text, "servicecontractid" integer, "checkedindate" date, "destructionapproveddate" date, "handlingunitstocklocationname" text, "originatorclientid" integer, "originatorclientname" text, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "compositeownerclientid" integer, "compositeownerclientname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_destructionapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "destructionapproveddate" date DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_destructionapprovallist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           t."assetserialno",
-           t."assetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isselected",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."trafficlightid",
-           t."weighbridgeticketname",
-           t."assetmodelname",
-           t."manufacturername",
-           t."manufacturerid",
-           t."locationid",
-           t."badgeclientname",
-           t."labelclientname",
-           t."filterassetmatchtypeid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."isinstorage",
-           t."stockcagestocklocationname",
-           t."servicecontractfullname",
-           t."servicecontractid",
-           t."checkedindate",
-           t."destructionapproveddate",
-           t."handlingunitstocklocationname",
-           t."originatorclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."criticalfailurecategoryid",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."stocklayerstocklocationfullname",
-           t."compositeownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assetstatusid" = $3)
-      AND ($4 IS NULL OR t."assettypeid" = $4)
-      AND ($5 IS NULL OR t."consignmentclientid" = $5)
-      AND ($6 IS NULL OR t."salesorderid" = $6)
-      AND ($7 IS NULL OR t."manufacturerid" = $7)
-      AND ($8 IS NULL OR t."locationid" = $8)
-      AND ($9 IS NULL OR t."filterassetmatchtypeid" = $9)
-      AND ($10 IS NULL OR upper(t."stockcagestocklocationname") = upper($10))
-      AND ($11 IS NULL OR t."servicecontractid" = $11)
-      AND ($12 IS NULL OR t."destructionapproveddate" = $12)
-      AND ($13 IS NULL OR upper(t."handlingunitstocklocationname") = upper($13))
-      AND ($15 IS NULL OR t."criticalfailurecategoryid" = $15)
-      AND ($16 IS NULL OR t."compositeownerclientid" = $16)
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -9050,39 +8421,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_destructionapproved_reportlist_row" LAN
            t."totalassetcount"
     FROM dbo."salesorderline" t
     WHERE ($3 IS NULL OR t."salesorderid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_DestructionList
-CREATE TYPE dbo."usp_getsalesorderline_destructionlist_row" AS ("assetid" integer, "assetserialno" text, "assettypename" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "ownerclientname" text, "assetstatusname" text, "assetmodelname" text, "manufacturername" text, "badgeclientname" text, "labelclientname" text, "weighbridgeticketname" text, "assetmatchtypename" text, "consignmentclientname" text, "destructionapproveddate" date, "servicecontractfullname" text, "destroyeddate" date, "handlingunitstocklocationname" text, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "isdestructionapproved" boolean, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_destructionlist"("destroyeddate" date DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_destructionlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetserialno",
-           t."assettypename",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."trafficlightid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assetmodelname",
-           t."manufacturername",
-           t."badgeclientname",
-           t."labelclientname",
-           t."weighbridgeticketname",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."destructionapproveddate",
-           t."servicecontractfullname",
-           t."destroyeddate",
-           t."handlingunitstocklocationname",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."stocklayerstocklocationfullname",
-           t."isdestructionapproved",
-           t."stocklocationname"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."destroyeddate" = $1)
-      AND ($2 IS NULL OR upper(t."stocklocationname") = upper($2))
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -9482,28 +8820,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" LAN
            t."hasactiveforeignassetrecipient"
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_InvalidImport
-CREATE TYPE dbo."usp_getsalesorderline_invalidimport_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "importorderlineid" integer, "manufacturername" text, "manufactureyear" integer, "rowno" integer, "salesorderid" integer, "errormessage" text, "servicecontractname" text, "shorterrormessage" text, "clientpalletref" text, "suggestedownerclientname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_invalidimport"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."importorderlineid",
-           t."manufacturername",
-           t."manufactureyear",
-           t."rowno",
-           t."salesorderid",
-           t."errormessage",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."shorterrormessage",
-           t."clientpalletref",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -10963,14 +10279,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoApproveAllForDispatch', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@DispatchApprovedDate=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@IsInStorage=' || coalesce($6::text, 'NULL') || ', ' || '@IsNotInStorage=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($11::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($12::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($13::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($14::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($15::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrderLine_UndoDestructionApproval
-CREATE FUNCTION dbo."usp_processsalesorderline_undodestructionapproval"("salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoDestructionApproval', "usp_processsalesorderline_undodestructionapproval"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_UndoDispatchApprovalList
 CREATE TYPE dbo."usp_getsalesorderline_undodispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "dispatchapproveddate" date, "isinstorage" boolean, "isnotinstorage" boolean, "isselected" boolean, "locationid" integer, "locationname" text, "manufacturerid" integer, "manufacturername" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "dispatchorderid" integer, "dispatchapprovedbyuid" integer, "dispatchapproveddatetime" timestamp, "dispatchapproveduserinitials" text, "undo" boolean, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "salesorderno" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "consignmentclientid" integer, "consignmentclientname" text, "dispatchapprovedstatusname" text, "stocklocationfullname" text, "stocklocationname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_undodispatchapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchapproveddate" date DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "dispatchapprovedbyuid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
@@ -11068,26 +10376,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UpdateServiceContract', NULL, '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@NewServiceContractID=' || coalesce($2::text, 'NULL') || ', ' || '@NewServiceContractIsActive=' || coalesce($3::text, 'NULL') || ', ' || '@NewServiceContractName=' || coalesce($4::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($5::text, 'NULL') || ', ' || '@IsCopyAllServiceItem=' || coalesce($6::text, 'NULL') || ', ' || '@IsIgnoreCopyAllServiceItemValidation=' || coalesce($7::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrderLine_ValidImport
-CREATE TYPE dbo."usp_getsalesorderline_validimport_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "importorderlineid" integer, "manufacturername" text, "manufactureyear" integer, "rowno" integer, "salesorderid" integer, "servicecontractname" text, "clientpalletref" text, "suggestedownerclientname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_validimport"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."importorderlineid",
-           t."manufacturername",
-           t."manufactureyear",
-           t."rowno",
-           t."salesorderid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."clientpalletref",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_Validate
 CREATE TYPE dbo."usp_getsalesorderline_validate_row" AS ("assetserialno" text, "recordstatus" text, "isuservisible" boolean);
 CREATE FUNCTION dbo."usp_getsalesorderline_validate"("isuservisible" boolean DEFAULT NULL)
@@ -11155,32 +10443,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderLineImport
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/SalesOrderLineImport_Delete
-CREATE FUNCTION dbo."usp_processsalesorderlineimport_delete"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesorderlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineImport_Delete', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLineImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processsalesorderlineimport_deleteinvalid"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesorderlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineImport_DeleteInvalid', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLineImport_Validate
-CREATE FUNCTION dbo."usp_processsalesorderlineimport_validate"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineImport_Validate', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderLoad
@@ -12549,14 +11811,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DispatchPalletParentStockLocationID', "usp_processstocklocation_dispatchpalletparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_EmptyStockCage
-CREATE FUNCTION dbo."usp_processstocklocation_emptystockcage"("stockcagestocklocationid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_EmptyStockCage', NULL, '@StockCageStockLocationID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL'));
 END $$;
 
 -- Silos/StockLocation_GenerateStockCage
