@@ -5,6 +5,7 @@
 #
 #   database/setup.sh [--datadir DIR] [--port PORT] [--database NAME] [--user NAME] [--password PW]
 #                     [--security-host HOST] [--security-port PORT] [--service-password PW]
+#                     [--scheduler-password PW]
 #                     [--smtp-host HOST] [--smtp-port PORT] [--blob-url URL] [--blob-account NAME] [--blob-key KEY]
 #                     [--blob-container NAME] [--reset] [--stop]
 #
@@ -20,6 +21,9 @@
 #                       GALROREN_SECURITY_PORT, default 127.0.0.1 / 54380); kept in Config and RemoteServer 3
 #   --service-password  password of galroren_securityservice, the stand-in's own login
 #                       (GALROREN_SERVICE_PASSWORD, default SecurityService#1)
+#   --scheduler-password
+#                       password of galroren_scheduler, the scheduler stand-in's login (stubs/Scheduler;
+#                       GALROREN_SCHEDULER_PASSWORD, default Scheduler#1)
 #   --smtp-host, --smtp-port
 #                       the SMTP server the e-mails go to (GALROREN_SMTP_HOST / GALROREN_SMTP_PORT, default
 #                       127.0.0.1 / 54325, e.g. python3 -m aiosmtpd); kept in RemoteServer 1, 9, 10 and 13
@@ -42,6 +46,7 @@ APP_PASSWORD="${GALROREN_PASSWORD:-Galroren#2024}"
 SECURITY_HOST="${GALROREN_SECURITY_HOST:-127.0.0.1}"
 SECURITY_PORT="${GALROREN_SECURITY_PORT:-54380}"
 SERVICE_PASSWORD="${GALROREN_SERVICE_PASSWORD:-SecurityService#1}"
+SCHEDULER_PASSWORD="${GALROREN_SCHEDULER_PASSWORD:-Scheduler#1}"
 SMTP_HOST="${GALROREN_SMTP_HOST:-127.0.0.1}"
 SMTP_PORT="${GALROREN_SMTP_PORT:-54325}"
 BLOB_URL="${GALROREN_BLOB_URL:-http://127.0.0.1:10000/devstoreaccount1}"
@@ -61,6 +66,7 @@ while [ $# -gt 0 ]; do
         --security-host) SECURITY_HOST="$2"; shift 2 ;;
         --security-port) SECURITY_PORT="$2"; shift 2 ;;
         --service-password) SERVICE_PASSWORD="$2"; shift 2 ;;
+        --scheduler-password) SCHEDULER_PASSWORD="$2"; shift 2 ;;
         --smtp-host) SMTP_HOST="$2"; shift 2 ;;
         --smtp-port) SMTP_PORT="$2"; shift 2 ;;
         --blob-url) BLOB_URL="$2"; shift 2 ;;
@@ -69,7 +75,7 @@ while [ $# -gt 0 ]; do
         --blob-container) BLOB_CONTAINER="$2"; shift 2 ;;
         --reset) RESET=1; shift ;;
         --stop) STOP=1; shift ;;
-        -h|--help) sed -n '2,33p' "$0"; exit 0 ;;
+        -h|--help) sed -n '2,37p' "$0"; exit 0 ;;
         *) echo "setup.sh: unknown option $1" >&2; exit 2 ;;
     esac
 done
@@ -139,12 +145,13 @@ fi
 # Cluster-wide roles: the owner of every object (CREATEROLE, to set user passwords), the group of all
 # program users, the group of trusted services, the security web service stand-in's login, the first user.
 psql_su -d postgres -v db="$DATABASE" -v app_login="$APP_LOGIN" -v app_password="$APP_PASSWORD" \
-        -v service_password="$SERVICE_PASSWORD" <<'SQL'
+        -v service_password="$SERVICE_PASSWORD" -v scheduler_password="$SCHEDULER_PASSWORD" <<'SQL'
 SET client_min_messages = warning;
 SELECT NOT EXISTS (SELECT 1 FROM pg_roles WHERE rolname = 'galroren_dbo') AS need_dbo,
        NOT EXISTS (SELECT 1 FROM pg_roles WHERE rolname = 'galroren_users') AS need_users,
        NOT EXISTS (SELECT 1 FROM pg_roles WHERE rolname = 'galroren_service') AS need_service,
        NOT EXISTS (SELECT 1 FROM pg_roles WHERE rolname = 'galroren_securityservice') AS need_securityservice,
+       NOT EXISTS (SELECT 1 FROM pg_roles WHERE rolname = 'galroren_scheduler') AS need_scheduler,
        NOT EXISTS (SELECT 1 FROM pg_roles WHERE rolname = :'app_login') AS need_app,
        NOT EXISTS (SELECT 1 FROM pg_database WHERE datname = :'db') AS need_db \gset
 \if :need_dbo
@@ -162,6 +169,10 @@ GRANT galroren_service TO galroren_dbo WITH ADMIN OPTION;
 CREATE ROLE galroren_securityservice LOGIN IN ROLE galroren_users, galroren_service;
 \endif
 ALTER ROLE galroren_securityservice PASSWORD :'service_password';
+\if :need_scheduler
+CREATE ROLE galroren_scheduler LOGIN IN ROLE galroren_users, galroren_service;
+\endif
+ALTER ROLE galroren_scheduler PASSWORD :'scheduler_password';
 \if :need_app
 CREATE ROLE :"app_login" LOGIN IN ROLE galroren_users;
 \endif

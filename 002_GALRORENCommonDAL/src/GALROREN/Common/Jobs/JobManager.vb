@@ -92,14 +92,20 @@ Namespace Global.GALROREN.Common.Jobs
       If cacheItem.Success AndAlso Not cacheItem.IsEmpty Then table = cacheItem.Data
 
       If table Is Nothing Then
-        table = New DataTable
-        table.Columns.Add(DAL.Silos.DBScheduleJob.Fields.JOBID, GetType(Integer))
-        table.Columns.Add(DAL.Silos.DBScheduleJob.Fields.JOBDEFID, GetType(Integer))
-        table.Columns.Add(DAL.Silos.DBScheduleJob.Fields.JOBNAME, GetType(String))
-        table.Columns.Add(DAL.Silos.DBScheduleJob.Fields.PARAMETERTEXT, GetType(String))
-        table.Columns.Add(DAL.Silos.DBScheduleJob.Fields.SCHEDULERID, GetType(Integer))
-        table.Rows.Add(If(CObj(jobID), DBNull.Value), jobDefID.GetValueOrDefault, CType(jobDefID.GetValueOrDefault, DBScheduleJobDef).ToString,
-                       DBNull.Value, If(CObj(schedulerID), DBNull.Value))
+        ' The columns of the procedure's (empty) result where it answered, so the jobs find every field.
+        table = If(cacheItem.Success AndAlso cacheItem.Data IsNot Nothing, cacheItem.Data.Clone(), New DataTable)
+        For Each column In {DAL.Silos.DBScheduleJob.Fields.JOBID, DAL.Silos.DBScheduleJob.Fields.JOBDEFID, DAL.Silos.DBScheduleJob.Fields.SCHEDULERID}
+          If Not table.Columns.Contains(column) Then table.Columns.Add(column, GetType(Integer))
+        Next
+        For Each column In {DAL.Silos.DBScheduleJob.Fields.JOBNAME, DAL.Silos.DBScheduleJob.Fields.PARAMETERTEXT}
+          If Not table.Columns.Contains(column) Then table.Columns.Add(column, GetType(String))
+        Next
+        Dim newRow As DataRow = table.NewRow()
+        newRow(DAL.Silos.DBScheduleJob.Fields.JOBID) = If(CObj(jobID), DBNull.Value)
+        newRow(DAL.Silos.DBScheduleJob.Fields.JOBDEFID) = jobDefID.GetValueOrDefault
+        newRow(DAL.Silos.DBScheduleJob.Fields.JOBNAME) = CType(jobDefID.GetValueOrDefault, DBScheduleJobDef).ToString
+        newRow(DAL.Silos.DBScheduleJob.Fields.SCHEDULERID) = If(CObj(schedulerID), DBNull.Value)
+        table.Rows.Add(newRow)
       End If
 
       Dim row As DataRow = table.Rows(0)
