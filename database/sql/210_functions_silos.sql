@@ -88,15 +88,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAddress_Copy', "usp_processaddress_copy"."addressid", '@AddressID=' || coalesce($1::text, 'NULL'));
 END $$;
 
--- Silos/Address_DeleteOrphans
-CREATE FUNCTION dbo."usp_processaddress_deleteorphans"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    NULL;  -- nothing the tables hold matches its parameters
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAddress_DeleteOrphans', NULL, NULL);
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ApprovalMethod
 -- ----------------------------------------------------------------------------------------------------
@@ -4177,14 +4168,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_ReSetIsDeploymentInProgress', NULL, NULL);
 END $$;
 
--- Silos/Config_ReSetIsFullValbeTroClientAssetImport
-CREATE FUNCTION dbo."usp_system_processconfig_resetisfullvalbetroclientassetimport"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_ReSetIsFullValbeTroClientAssetImport', NULL, NULL);
-END $$;
-
 -- Silos/Config_ReportText
 CREATE FUNCTION dbo."usp_saveconfig_reporttext"(INOUT "configid" integer DEFAULT NULL, "disposal_summaryemailtext" text DEFAULT NULL, "disposal_summaryintrotext" text DEFAULT NULL, "foreignasset_consignmentclientemailtext" text DEFAULT NULL, "foreignasset_originatorclientemailtext" text DEFAULT NULL, "repatriation_consignmentclientemailtext" text DEFAULT NULL, "repatriation_consignmentclientintrotext" text DEFAULT NULL, "triage_consignmentclientemailtext" text DEFAULT NULL, "triage_consignmentclientintrotext" text DEFAULT NULL, "triage_originatorclientemailtext" text DEFAULT NULL, "triage_originatorclientintrotext" text DEFAULT NULL, "reportaddresstext" text DEFAULT NULL, "reportcontacttext" text DEFAULT NULL, "reportnonconformancetext" text DEFAULT NULL, "repatriation_ownernotificationemailtext" text DEFAULT NULL, "repatriation_unknownownernotificationemailtext" text DEFAULT NULL, "clientreportccemailaddress" text DEFAULT NULL, "destructioncertificateaddresstext" text DEFAULT NULL, "destructioncertificatedocumentcontroltext" text DEFAULT NULL, "foreignassetccemailaddress" text DEFAULT NULL, "repatassetccemailaddress" text DEFAULT NULL, "invoicefootertext" text DEFAULT NULL, "statementfootertext" text DEFAULT NULL, "instockassetreporterroremailaddress" text DEFAULT NULL, "reporterroremailtext" text DEFAULT NULL, "clientinvoiceccemailaddress" text DEFAULT NULL, "clientinvoiceapprovalexceededemailtext" text DEFAULT NULL, "clientinvoiceapprovalwarningemailtext" text DEFAULT NULL, "clientinvoiceemailtext" text DEFAULT NULL, "clientinvoicedefaultcreditdays" integer DEFAULT NULL, "clientstatementemailtext" text DEFAULT NULL, "asseteventreporterroremailaddress" text DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -4216,14 +4199,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_SetIsDeploymentInProgress', NULL, NULL);
-END $$;
-
--- Silos/Config_SetIsFullValbeTroClientAssetImport
-CREATE FUNCTION dbo."usp_system_processconfig_setisfullvalbetroclientassetimport"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_SetIsFullValbeTroClientAssetImport', NULL, NULL);
 END $$;
 
 -- Silos/Config_UpdateScript
@@ -5818,14 +5793,6 @@ END $$;
 -- ErrorLog
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ErrorLog_Overnight
-CREATE FUNCTION dbo."usp_system_processerrorlog_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessErrorLog_Overnight', NULL, NULL);
-END $$;
-
 -- Silos/ErrorLog_Retry
 CREATE FUNCTION dbo."usp_system_processerrorlog_retry"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -5922,14 +5889,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     UPDATE dbo."eventlog" AS t SET "notes" = $2 WHERE t."eventlogid" = $1;
-END $$;
-
--- Silos/EventLog_Overnight
-CREATE FUNCTION dbo."usp_system_processeventlog_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessEventLog_Overnight', NULL, NULL);
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
@@ -6053,18 +6012,6 @@ CREATE FUNCTION dbo."usp_getfileref_filestoragelist"()
 RETURNS SETOF dbo."usp_getfileref_filestoragelist_row" LANGUAGE sql STABLE AS $$
     SELECT t."filerefid",
            t."filestoragename"
-    FROM dbo."fileref" t
-    ORDER BY t."filerefid"
-$$;
-
--- Silos/FileRef_OrphanList
-CREATE TYPE dbo."usp_getfileref_orphanlist_row" AS ("filerefid" integer, "filesubtypeadminname" text, "fileextension" text, "filename" text);
-CREATE FUNCTION dbo."usp_getfileref_orphanlist"()
-RETURNS SETOF dbo."usp_getfileref_orphanlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."filerefid",
-           t."filesubtypeadminname",
-           t."fileextension",
-           t."filename"
     FROM dbo."fileref" t
     ORDER BY t."filerefid"
 $$;
@@ -6448,14 +6395,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- LoginSession
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/LoginSession_Overnight
-CREATE FUNCTION dbo."usp_system_processloginsession_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessLoginSession_Overnight', NULL, NULL);
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ManufactureYear
@@ -7314,14 +7253,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- RefreshIndexes
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/RefreshIndexes
-CREATE FUNCTION dbo."usp_admin_processrefreshindexes"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_Admin_ProcessRefreshIndexes', NULL, NULL);
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- RefreshViews
