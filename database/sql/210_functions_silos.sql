@@ -88,15 +88,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAddress_Copy', "usp_processaddress_copy"."addressid", '@AddressID=' || coalesce($1::text, 'NULL'));
 END $$;
 
--- Silos/Address_DeleteOrphans
-CREATE FUNCTION dbo."usp_processaddress_deleteorphans"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    NULL;  -- nothing the tables hold matches its parameters
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAddress_DeleteOrphans', NULL, NULL);
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ApprovalMethod
 -- ----------------------------------------------------------------------------------------------------
@@ -3907,14 +3898,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_ReSetIsDeploymentInProgress', NULL, NULL);
 END $$;
 
--- Silos/Config_ReSetIsFullValbeTroClientAssetImport
-CREATE FUNCTION dbo."usp_system_processconfig_resetisfullvalbetroclientassetimport"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_ReSetIsFullValbeTroClientAssetImport', NULL, NULL);
-END $$;
-
 -- Silos/Config_ReportText
 CREATE FUNCTION dbo."usp_saveconfig_reporttext"(INOUT "configid" integer DEFAULT NULL, "disposal_summaryemailtext" text DEFAULT NULL, "disposal_summaryintrotext" text DEFAULT NULL, "foreignasset_consignmentclientemailtext" text DEFAULT NULL, "foreignasset_originatorclientemailtext" text DEFAULT NULL, "repatriation_consignmentclientemailtext" text DEFAULT NULL, "repatriation_consignmentclientintrotext" text DEFAULT NULL, "triage_consignmentclientemailtext" text DEFAULT NULL, "triage_consignmentclientintrotext" text DEFAULT NULL, "triage_originatorclientemailtext" text DEFAULT NULL, "triage_originatorclientintrotext" text DEFAULT NULL, "reportaddresstext" text DEFAULT NULL, "reportcontacttext" text DEFAULT NULL, "reportnonconformancetext" text DEFAULT NULL, "repatriation_ownernotificationemailtext" text DEFAULT NULL, "repatriation_unknownownernotificationemailtext" text DEFAULT NULL, "clientreportccemailaddress" text DEFAULT NULL, "destructioncertificateaddresstext" text DEFAULT NULL, "destructioncertificatedocumentcontroltext" text DEFAULT NULL, "foreignassetccemailaddress" text DEFAULT NULL, "repatassetccemailaddress" text DEFAULT NULL, "invoicefootertext" text DEFAULT NULL, "statementfootertext" text DEFAULT NULL, "instockassetreporterroremailaddress" text DEFAULT NULL, "reporterroremailtext" text DEFAULT NULL, "clientinvoiceccemailaddress" text DEFAULT NULL, "clientinvoiceapprovalexceededemailtext" text DEFAULT NULL, "clientinvoiceapprovalwarningemailtext" text DEFAULT NULL, "clientinvoiceemailtext" text DEFAULT NULL, "clientinvoicedefaultcreditdays" integer DEFAULT NULL, "clientstatementemailtext" text DEFAULT NULL, "asseteventreporterroremailaddress" text DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -3946,14 +3929,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_SetIsDeploymentInProgress', NULL, NULL);
-END $$;
-
--- Silos/Config_SetIsFullValbeTroClientAssetImport
-CREATE FUNCTION dbo."usp_system_processconfig_setisfullvalbetroclientassetimport"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_SetIsFullValbeTroClientAssetImport', NULL, NULL);
 END $$;
 
 -- Silos/Config_UpdateScript
@@ -4415,114 +4390,9 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessDBSchedule_Cancel', NULL, '@ScheduleDateTime=' || coalesce($1::text, 'NULL') || ', ' || '@ScheduleID=' || coalesce($2::text, 'NULL'));
 END $$;
 
--- Silos/DBSchedule_Immediate
-CREATE FUNCTION dbo."usp_system_processdbschedule_immediate"("jobdefid" integer DEFAULT NULL, "parametertext" text DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessDBSchedule_Immediate', NULL, '@JobDefID=' || coalesce($1::text, 'NULL') || ', ' || '@ParameterText=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- DBScheduleJob
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/DBScheduleJob
-CREATE TYPE dbo."usp_system_getdbschedulejob_row" AS ("adminname" text, "appid" integer, "appnamespace" text, "backupcontainername" text, "backupfilefolder" text, "displayname" text, "fromdatabasename" text, "fromservername" text, "fromservershortname" text, "haseventlog" boolean, "isfromazure" boolean, "isimmediate" boolean, "isliveserver" boolean, "isnotifyalertemail" boolean, "isnotifyuseremail" boolean, "istoazure" boolean, "istodevdatabase" boolean, "jobdatabaseid" integer, "jobdefid" integer, "jobdisplayname" text, "jobid" integer, "jobname" text, "operationsubtypeid" integer, "operationsubtypename" text, "operationtypeid" integer, "operationtypename" text, "parametertext" text, "procname" text, "requestedbyemailaddress" text, "requestedbyuid" integer, "requesteddatetime" timestamp, "todatabasename" text, "toservername" text, "toservershortname" text, "requestedbyuserdisplayname" text, "blackouttimefrom" text, "blackouttimeto" text, "schedulerid" integer, "blockeduntildatetime" timestamp, "overridequerytimeout" text, "dailybackupretentiondays" integer, "hourlybackupretentiondays" integer, "monthlybackupretentiondays" integer);
-CREATE FUNCTION dbo."usp_system_getdbschedulejob"("haseventlog" boolean DEFAULT NULL, "jobdefid" integer DEFAULT NULL, "jobid" integer DEFAULT NULL, "schedulerid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_system_getdbschedulejob_row" LANGUAGE sql STABLE AS $$
-    SELECT t."adminname",
-           t."appid",
-           t."appnamespace",
-           t."backupcontainername",
-           t."backupfilefolder",
-           t."displayname",
-           t."fromdatabasename",
-           t."fromservername",
-           t."fromservershortname",
-           t."haseventlog",
-           t."isfromazure",
-           t."isimmediate",
-           t."isliveserver",
-           t."isnotifyalertemail",
-           t."isnotifyuseremail",
-           t."istoazure",
-           t."istodevdatabase",
-           t."jobdatabaseid",
-           t."jobdefid",
-           t."jobdisplayname",
-           t."jobid",
-           t."jobname",
-           t."operationsubtypeid",
-           t."operationsubtypename",
-           t."operationtypeid",
-           t."operationtypename",
-           t."parametertext",
-           t."procname",
-           t."requestedbyemailaddress",
-           t."requestedbyuid",
-           t."requesteddatetime",
-           t."todatabasename",
-           t."toservername",
-           t."toservershortname",
-           t."requestedbyuserdisplayname",
-           t."blackouttimefrom",
-           t."blackouttimeto",
-           t."schedulerid",
-           t."blockeduntildatetime",
-           t."overridequerytimeout",
-           t."dailybackupretentiondays",
-           t."hourlybackupretentiondays",
-           t."monthlybackupretentiondays"
-    FROM dbo."dbschedulejob" t
-    WHERE ($3 IS NULL OR t."jobid" = $3)
-    ORDER BY t."dbschedulejobid"
-$$;
-
--- Silos/DBScheduleJob_ClearBlockedUntilDateTime
-CREATE FUNCTION dbo."usp_system_processdbschedulejob_clearblockeduntildatetime"("jobid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessDBScheduleJob_ClearBlockedUntilDateTime', NULL, '@JobID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DBScheduleJob_IsBlackOutTime
-CREATE TYPE dbo."usp_system_getdbschedulejob_isblackouttime_row" AS ("isblackouttime" boolean, "jobid" integer);
-CREATE FUNCTION dbo."usp_system_getdbschedulejob_isblackouttime"("jobid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_system_getdbschedulejob_isblackouttime_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isblackouttime",
-           t."jobid"
-    FROM dbo."dbschedulejob" t
-    WHERE ($1 IS NULL OR t."jobid" = $1)
-    ORDER BY t."dbschedulejobid"
-$$;
-
--- Silos/DBScheduleJob_Reset
-CREATE FUNCTION dbo."usp_system_processdbschedulejob_reset"("jobid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessDBScheduleJob_Reset', NULL, '@JobID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DBScheduleJob_TaskList
-CREATE TYPE dbo."usp_system_getdbschedulejob_tasklist_row" AS ("iscancelonerror" boolean, "isimmediate" boolean, "jobid" integer, "parametertext" text, "scheduledatetime" timestamp, "scheduleid" integer, "schedulename" text, "schedulerid" integer, "jobdefid" integer, "schedulername" text);
-CREATE FUNCTION dbo."usp_system_getdbschedulejob_tasklist"("schedulerid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_system_getdbschedulejob_tasklist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."iscancelonerror",
-           t."isimmediate",
-           t."jobid",
-           t."parametertext",
-           t."scheduledatetime",
-           t."scheduleid",
-           t."schedulename",
-           t."schedulerid",
-           t."jobdefid",
-           t."schedulername"
-    FROM dbo."dbschedulejob" t
-    ORDER BY t."dbschedulejobid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- DBScheduleJobTable
@@ -5396,14 +5266,6 @@ END $$;
 -- ErrorLog
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ErrorLog_Overnight
-CREATE FUNCTION dbo."usp_system_processerrorlog_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessErrorLog_Overnight', NULL, NULL);
-END $$;
-
 -- Silos/ErrorLog_Retry
 CREATE FUNCTION dbo."usp_system_processerrorlog_retry"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -5500,14 +5362,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     UPDATE dbo."eventlog" AS t SET "notes" = $2 WHERE t."eventlogid" = $1;
-END $$;
-
--- Silos/EventLog_Overnight
-CREATE FUNCTION dbo."usp_system_processeventlog_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessEventLog_Overnight', NULL, NULL);
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
@@ -5631,18 +5485,6 @@ CREATE FUNCTION dbo."usp_getfileref_filestoragelist"()
 RETURNS SETOF dbo."usp_getfileref_filestoragelist_row" LANGUAGE sql STABLE AS $$
     SELECT t."filerefid",
            t."filestoragename"
-    FROM dbo."fileref" t
-    ORDER BY t."filerefid"
-$$;
-
--- Silos/FileRef_OrphanList
-CREATE TYPE dbo."usp_getfileref_orphanlist_row" AS ("filerefid" integer, "filesubtypeadminname" text, "fileextension" text, "filename" text);
-CREATE FUNCTION dbo."usp_getfileref_orphanlist"()
-RETURNS SETOF dbo."usp_getfileref_orphanlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."filerefid",
-           t."filesubtypeadminname",
-           t."fileextension",
-           t."filename"
     FROM dbo."fileref" t
     ORDER BY t."filerefid"
 $$;
@@ -6026,14 +5868,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- LoginSession
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/LoginSession_Overnight
-CREATE FUNCTION dbo."usp_system_processloginsession_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessLoginSession_Overnight', NULL, NULL);
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ManufactureYear
@@ -6892,14 +6726,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- RefreshIndexes
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/RefreshIndexes
-CREATE FUNCTION dbo."usp_admin_processrefreshindexes"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_Admin_ProcessRefreshIndexes', NULL, NULL);
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- RefreshViews
