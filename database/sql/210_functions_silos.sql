@@ -730,14 +730,6 @@ RETURNS SETOF dbo."usp_getasset_stocktakesimplesearch_row" LANGUAGE sql STABLE A
     ORDER BY t."assetid"
 $$;
 
--- Silos/Asset_UpdateAssetType
-CREATE FUNCTION dbo."usp_processasset_updateassettype"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_UpdateAssetType', NULL, NULL);
-END $$;
-
 -- Silos/Asset_Web
 CREATE TYPE dbo."usp_getasset_web_row" AS ("assetfullname" text, "assetid" integer, "assetmatchtypename" text, "assetmatchtypetrafficlightid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "servicecontractname" text, "ownerclientname" text, "salesorderno" integer, "webuid" integer, "issalesorderlinevisible" boolean, "dispatchorderno" integer, "trafficlightid" integer);
 CREATE FUNCTION dbo."usp_getasset_web"("assetid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
@@ -1389,14 +1381,6 @@ RETURNS SETOF dbo."usp_getassetserviceitem_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."assetserviceitemid"
 $$;
 
--- Silos/AssetServiceItem
-CREATE FUNCTION dbo."usp_saveassetserviceitem"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."assetserviceitem" DEFAULT VALUES;
-END $$;
-
 -- Silos/AssetServiceItem_CodeAndFailureExport
 CREATE TYPE dbo."usp_getassetserviceitem_codeandfailureexport_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetserviceitemstatusname" text, "assetstatusname" text, "assettypeid" integer, "failurecategoryid" integer, "failurecategoryname" text, "filterassetserviceitemstatusid" integer, "isinstock" boolean, "islast" boolean, "posttestresulttext" text, "pretestresulttext" text, "processeddatetime" timestamp, "repairsuccessynanswerid" integer, "repairsuccessynanswername" text, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemfullname" text, "serviceitemnotes" text, "serviceitemtypeid" integer, "softwarecode" text, "assettypename" text, "consignmentclientname" text, "consignmentclientid" integer);
 CREATE FUNCTION dbo."usp_getassetserviceitem_codeandfailureexport"("processedfromdate" date DEFAULT NULL, "processedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetserviceitemstatusid" integer DEFAULT NULL, "isinstock" boolean DEFAULT NULL, "islast" boolean DEFAULT NULL, "repairsuccessynanswerid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "serviceitemtypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
@@ -1615,29 +1599,12 @@ BEGIN
     DELETE FROM dbo."assetstorage" t WHERE t."assetstorageid" = $1;
 END $$;
 
--- Silos/AssetStorage_Add
-CREATE FUNCTION dbo."usp_processassetstorage_add"("salesorderlineid" integer DEFAULT NULL, INOUT "assetcount" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."assetstorage" AS t ("salesorderlineid", "stockcagestocklocationname", "locationid") VALUES ($1, $3, $4);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Add', NULL, '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetCount=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL'));
-END $$;
-
 -- Silos/AssetStorage_Auto
 CREATE FUNCTION dbo."usp_processassetstorage_auto"()
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Auto', NULL, NULL);
-END $$;
-
--- Silos/AssetStorage_End
-CREATE FUNCTION dbo."usp_processassetstorage_end"("salesorderlineid" integer DEFAULT NULL, INOUT "assetcount" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_End', NULL, '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetCount=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL'));
 END $$;
 
 -- Silos/AssetStorage_List
@@ -7214,50 +7181,6 @@ RETURNS SETOF dbo."usp_getpicklist_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."picklistid"
 $$;
 
--- Silos/PickList
-CREATE FUNCTION dbo."usp_savepicklist"(INOUT "picklistid" integer DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "fromstocklocationid" integer DEFAULT NULL, "notes" text DEFAULT NULL, "tostocklocationid" integer DEFAULT NULL, "vehiclereg" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."picklist" AS t ("fromlocationid", "tolocationid", "fromstocklocationid", "notes", "tostocklocationid", "vehiclereg") VALUES ($2, $3, $4, $5, $6, $7) RETURNING t."picklistid" INTO "usp_savepicklist"."picklistid";
-    ELSE
-        UPDATE dbo."picklist" AS t SET "fromlocationid" = $2, "tolocationid" = $3, "fromstocklocationid" = $4, "notes" = $5, "tostocklocationid" = $6, "vehiclereg" = $7 WHERE t."picklistid" = $1;
-    END IF;
-END $$;
-
--- Silos/PickList_Abort
-CREATE FUNCTION dbo."usp_processpicklist_abort"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Abort', "usp_processpicklist_abort"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/PickList_Cancel
-CREATE FUNCTION dbo."usp_processpicklist_cancel"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Cancel', "usp_processpicklist_cancel"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/PickList_Complete
-CREATE FUNCTION dbo."usp_processpicklist_complete"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Complete', "usp_processpicklist_complete"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/PickList_Confirm
-CREATE FUNCTION dbo."usp_processpicklist_confirm"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Confirm', "usp_processpicklist_confirm"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/PickList_List
 CREATE TYPE dbo."usp_getpicklist_list_row" AS ("picklistid" integer, "fromlocationid" integer, "fromlocationname" text, "tolocationid" integer, "tolocationname" text, "pickdate" date, "picklistref" text, "trafficlightid" integer, "pickliststatusname" text, "picklistitem_handlingunitcount" integer, "picklistitem_stockcagecount" integer, "filterhandlingunitstocklocationname" text, "filterstockcagestocklocationname" text, "fromstocklocationid" integer, "fromstocklocationname" text, "tostocklocationid" integer, "tostocklocationname" text, "vehiclereg" text, "filterpickliststatusid" integer, "filterdispatchpalletstocklocationname" text, "picklistitem_dispatchpalletcount" integer, "filterdeliverypalletstocklocationname" text, "picklistitem_deliverypalletcount" integer);
 CREATE FUNCTION dbo."usp_getpicklist_list"("fromlocationid" integer DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "picklistref" text DEFAULT NULL, "datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "filterhandlingunitstocklocationname" text DEFAULT NULL, "filterstockcagestocklocationname" text DEFAULT NULL, "fromstocklocationid" integer DEFAULT NULL, "tostocklocationid" integer DEFAULT NULL, "filterpickliststatusid" integer DEFAULT NULL, "filterdispatchpalletstocklocationname" text DEFAULT NULL, "filterdeliverypalletstocklocationname" text DEFAULT NULL)
@@ -7310,26 +7233,6 @@ RETURNS SETOF dbo."usp_getpicklistitem_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."picklistitemid"
 $$;
 
--- Silos/PickListItem
-CREATE FUNCTION dbo."usp_savepicklistitem"("picklistid" integer DEFAULT NULL, INOUT "picklistitemid" integer DEFAULT NULL, "itemstocklocationname" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."picklistitem" AS t ("picklistid", "itemstocklocationname") VALUES ($1, $3) RETURNING t."picklistitemid" INTO "usp_savepicklistitem"."picklistitemid";
-    ELSE
-        UPDATE dbo."picklistitem" AS t SET "picklistid" = $1, "itemstocklocationname" = $3 WHERE t."picklistitemid" = $2;
-    END IF;
-END $$;
-
--- Silos/PickListItem_Abort
-CREATE FUNCTION dbo."usp_processpicklistitem_abort"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickListItem_Abort', NULL, NULL);
-END $$;
-
 -- Silos/PickListItem_DispatchOrderStockLocation
 CREATE TYPE dbo."usp_getpicklistitem_dispatchorderstocklocation_row" AS ("itemstocklocationname" text, "alldispatchorderassetcount" integer);
 CREATE FUNCTION dbo."usp_getpicklistitem_dispatchorderstocklocation"("itemstocklocationname" text DEFAULT NULL)
@@ -7366,27 +7269,6 @@ RETURNS SETOF dbo."usp_getpicklistitem_list_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."picklistid" = $1)
     ORDER BY t."picklistitemid"
 $$;
-
--- Silos/PickListItem_Missing
-CREATE FUNCTION dbo."usp_processpicklistitem_missing"("picklistitemid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickListItem_Missing', "usp_processpicklistitem_missing"."picklistitemid", '@PickListItemID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/PickListItem_Received
-CREATE FUNCTION dbo."usp_processpicklistitem_received"("itemstocklocationname" text DEFAULT NULL, INOUT "picklistitemid" integer DEFAULT NULL, "isunexpected" boolean DEFAULT NULL, "picklistid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."picklistitem" AS t ("itemstocklocationname", "isunexpected", "picklistid") VALUES ($1, coalesce($3, false), $4) RETURNING t."picklistitemid" INTO "usp_processpicklistitem_received"."picklistitemid";
-    ELSE
-        UPDATE dbo."picklistitem" AS t SET "itemstocklocationname" = coalesce($1, t."itemstocklocationname"), "isunexpected" = coalesce($3, false), "picklistid" = coalesce($4, t."picklistid") WHERE t."picklistitemid" = $2;
-    END IF;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickListItem_Received', "usp_processpicklistitem_received"."picklistitemid", '@ItemStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@PickListItemID=' || coalesce($2::text, 'NULL') || ', ' || '@IsUnexpected=' || coalesce($3::text, 'NULL') || ', ' || '@PickListID=' || coalesce($4::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- PickListItemStatus
@@ -8021,29 +7903,12 @@ RETURNS SETOF dbo."usp_getsalesorder_add_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."salesorderid"
 $$;
 
--- Silos/SalesOrder_CalcTotals
-CREATE FUNCTION dbo."usp_processsalesorder_calctotals"("salesorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "prevstockcagestocklocationid" integer DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorder" AS t SET "dispatchorderid" = coalesce($2, t."dispatchorderid"), "prevstockcagestocklocationid" = coalesce($3, t."prevstockcagestocklocationid"), "salesorderloadid" = coalesce($4, t."salesorderloadid") WHERE t."salesorderid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_CalcTotals', "usp_processsalesorder_calctotals"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL') || ', ' || '@PrevStockCageStockLocationID=' || coalesce($3::text, 'NULL') || ', ' || '@SalesOrderLoadID=' || coalesce($4::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($5::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrder_Cancel
 CREATE FUNCTION dbo."usp_processsalesorder_cancel"("salesorderid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Cancel', "usp_processsalesorder_cancel"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrder_CheckIn
-CREATE FUNCTION dbo."usp_processsalesorder_checkin"("salesorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_CheckIn', "usp_processsalesorder_checkin"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrder_Confirm
@@ -8553,14 +8418,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetserviceitem_row" LANGUAGE sql STAB
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_AssetServiceItemCalcTotals
-CREATE FUNCTION dbo."usp_processsalesorderline_assetserviceitemcalctotals"("isovernight" boolean DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals', "usp_processsalesorderline_assetserviceitemcalctotals"."salesorderlineid", '@IsOvernight=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_AuditTrail
 CREATE TYPE dbo."usp_getsalesorderline_audittrail_row" AS ("auditname" text, "audittext" text, "salesorderlineid" integer, "assetserviceitemid" integer, "salesorderno" integer, "weighbridgeticketname" text, "assetid" integer, "clientid" integer, "filerefid" integer, "hasfilerefid" integer, "hasdestructioncertificateid" integer, "destructioncertificateid" integer, "hasdropdown" boolean, "shortnotes" text, "hasnotes" boolean, "hassalesorderlinefileid" integer, "salesorderlinefileid" integer, "dispatchorderid" integer, "hasdispatchorderid" integer, "hassalesorderid" integer, "salesorderid" integer, "hasservicecontractid" integer, "servicecontractid" integer, "hasreverserepairchildassetid" integer, "hasreverserepairparentassetid" integer, "reverserepairchildassetid" integer, "reverserepairparentassetid" integer, "hasrepatassetactionid" integer, "repatassetactionid" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_audittrail"("salesorderlineid" integer DEFAULT NULL, "assetid" integer DEFAULT NULL)
@@ -8708,15 +8565,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CalcSuggestedServiceContractID', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrderLine_CalcTotals
-CREATE FUNCTION dbo."usp_processsalesorderline_calctotals"("salesorderlineid" integer DEFAULT NULL, "isovernight" boolean DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "assetid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "dispatchorderid" = coalesce($3, t."dispatchorderid"), "assetid" = coalesce($4, t."assetid"), "salesorderid" = coalesce($6, t."salesorderid") WHERE t."salesorderlineid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CalcTotals', "usp_processsalesorderline_calctotals"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@IsOvernight=' || coalesce($2::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($3::text, 'NULL') || ', ' || '@AssetID=' || coalesce($4::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($5::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($6::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_CheckInChangeList
 CREATE TYPE dbo."usp_getsalesorderline_checkinchangelist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "manufacturername" text, "manufactureyear" integer, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "salesorderlineid" integer, "servicecontractname" text, "salesorderid" integer, "assetstatusname" text, "consignmentclientid" integer, "consignmentclientname" text, "salesorderno" integer, "assetid" integer, "originalservicecontractname" text, "checkedindate" date, "isservicecontractdiff" boolean);
 CREATE FUNCTION dbo."usp_getsalesorderline_checkinchangelist"("salesorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "isservicecontractdiff" boolean DEFAULT NULL)
@@ -8820,14 +8668,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_checkineditor_row" LANGUAGE sql STABLE 
     WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_CheckInPhoto
-CREATE FUNCTION dbo."usp_processsalesorderline_checkinphoto"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CheckInPhoto', NULL, NULL);
-END $$;
 
 -- Silos/SalesOrderLine_CheckedInList
 CREATE TYPE dbo."usp_getsalesorderline_checkedinlist_row" AS ("assetmatchtypename" text, "assetserialno" text, "assettypename" text, "salesorderid" integer, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "assetmodelname" text, "assetstatusname" text, "servicetypename" text, "stocklocationfullname" text, "iscurrentuser" boolean, "isrecent" boolean, "deliverypalletstocklocationname" text, "canbeprocessed" boolean, "isallinstock" boolean, "modelgroupname" text, "compositeownerclientname" text);
@@ -11315,14 +11155,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderMode_Overnight', NULL, NULL);
 END $$;
 
--- Silos/SalesOrderMode_Update
-CREATE FUNCTION dbo."usp_processsalesordermode_update"("isdisposalcheckinanddestroy" boolean DEFAULT NULL, "istriagecheckinandprocess" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "isnotcheckinphotoreq" boolean DEFAULT NULL, "isgasregulatorcheckin" boolean DEFAULT NULL, "deliverypalletstocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderMode_Update', NULL, '@IsDisposalCheckInAndDestroy=' || coalesce($1::text, 'NULL') || ', ' || '@IsTriageCheckInAndProcess=' || coalesce($2::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($3::text, 'NULL') || ', ' || '@IsNotCheckInPhotoReq=' || coalesce($4::text, 'NULL') || ', ' || '@IsGasRegulatorCheckIn=' || coalesce($5::text, 'NULL') || ', ' || '@DeliveryPalletStockLocationID=' || coalesce($6::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderStatus
 -- ----------------------------------------------------------------------------------------------------
@@ -12226,29 +12058,12 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AddDispatchPallet', "usp_processstocklocation_adddispatchpallet"."stocklocationid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($4::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($5::text, 'NULL'));
 END $$;
 
--- Silos/StockLocation_AddStockCage
-CREATE FUNCTION dbo."usp_processstocklocation_addstockcage"("consignmentclientid" integer DEFAULT NULL, "layercount" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, INOUT "stockcagestocklocationid" integer DEFAULT NULL, "parentstocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."stocklocation" AS t ("consignmentclientid", "layercount", "locationid", "isinternal", "isstockcageforeignasset", "stockcageassetmodelid", "stockcageassetstatusid", "stockcagefailurecategoryid", "stockcagemodelgroupid", "stockcageservicecontractid", "stockcagestocklocationid", "parentstocklocationname", "assettypeid", "isstockcagerepatriation", "stockcageownerclientid", "stockcagereturnreasonid") VALUES ($1, $2, $3, coalesce($4, false), coalesce($5, false), $6, $7, $8, $9, $10, $11, $12, $13, coalesce($14, false), $15, $16);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AddStockCage', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@IsInternal=' || coalesce($4::text, 'NULL') || ', ' || '@IsStockCageForeignAsset=' || coalesce($5::text, 'NULL') || ', ' || '@StockCageAssetModelID=' || coalesce($6::text, 'NULL') || ', ' || '@StockCageAssetStatusID=' || coalesce($7::text, 'NULL') || ', ' || '@StockCageFailureCategoryID=' || coalesce($8::text, 'NULL') || ', ' || '@StockCageModelGroupID=' || coalesce($9::text, 'NULL') || ', ' || '@StockCageServiceContractID=' || coalesce($10::text, 'NULL') || ', ' || '@StockCageStockLocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($12::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($13::text, 'NULL') || ', ' || '@IsStockCageRepatriation=' || coalesce($14::text, 'NULL') || ', ' || '@StockCageOwnerClientID=' || coalesce($15::text, 'NULL') || ', ' || '@StockCageReturnReasonID=' || coalesce($16::text, 'NULL'));
-END $$;
-
 -- Silos/StockLocation_AssignAllDispatchPalletDispatchLoadID
 CREATE FUNCTION dbo."usp_processstocklocation_assignalldispatchpalletdispatchloadid"()
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AssignAllDispatchPalletDispatchLoadID', NULL, NULL);
-END $$;
-
--- Silos/StockLocation_BatchAddHandlingUnit
-CREATE FUNCTION dbo."usp_processstocklocation_batchaddhandlingunit"("consignmentclientid" integer DEFAULT NULL, "handlingunitcount" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, INOUT "handlingunitstocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_BatchAddHandlingUnit', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL') || ', ' || '@HandlingUnitCount=' || coalesce($2::text, 'NULL') || ', ' || '@IsInternal=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL') || ', ' || '@ParentStockLocationID=' || coalesce($5::text, 'NULL') || ', ' || '@HandlingUnitStockLocationID=' || coalesce($6::text, 'NULL'));
 END $$;
 
 -- Silos/StockLocation_CheckInArea
@@ -12271,14 +12086,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CloseDispatchPallet', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationID=' || coalesce($2::text, 'NULL'));
 END $$;
 
--- Silos/StockLocation_CloseStockCage
-CREATE FUNCTION dbo."usp_processstocklocation_closestockcage"("locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CloseStockCage', NULL, '@LocationID=' || coalesce($1::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@Undo=' || coalesce($3::text, 'NULL'));
-END $$;
-
 -- Silos/StockLocation_CompleteDispatchLayer
 CREATE FUNCTION dbo."usp_processstocklocation_completedispatchlayer"("undo" boolean DEFAULT NULL, "dispatchlayerstocklocationid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -12293,22 +12100,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteDispatchPallet', NULL, '@DispatchPalletStockLocationID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_CompleteStockCage
-CREATE FUNCTION dbo."usp_processstocklocation_completestockcage"("locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteStockCage', NULL, '@LocationID=' || coalesce($1::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_CompleteStockLayer
-CREATE FUNCTION dbo."usp_processstocklocation_completestocklayer"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteStockLayer', NULL, NULL);
 END $$;
 
 -- Silos/StockLocation_DeliveryPalletCheckIn
@@ -12333,14 +12124,6 @@ RETURNS SETOF dbo."usp_getstocklocation_deliverypalletcheckin_row" LANGUAGE sql 
     WHERE ($1 IS NULL OR t."deliverypalletstocklocationid" = $1)
     ORDER BY t."stocklocationid"
 $$;
-
--- Silos/StockLocation_DeliveryPalletCheckIn
-CREATE FUNCTION dbo."usp_processstocklocation_deliverypalletcheckin"("undo" boolean DEFAULT NULL, "deliverypalletstocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DeliveryPalletCheckIn', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DeliveryPalletStockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
 
 -- Silos/StockLocation_DeliveryPalletLabel
 CREATE TYPE dbo."usp_getstocklocation_deliverypalletlabel_row" AS ("locationname" text, "originatorclientname" text, "salesorderno" integer, "salesordernotext" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationnotext" text, "stocklocationtypename" text, "consignmentclientname" text);
@@ -12383,15 +12166,6 @@ RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlist_row" LANGUAGE sql STA
       AND ($3 IS NULL OR t."parentstocklocationid" = $3)
     ORDER BY t."stocklocationid"
 $$;
-
--- Silos/StockLocation_DeliveryPalletParentStockLocationID
-CREATE FUNCTION dbo."usp_processstocklocation_deliverypalletparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DeliveryPalletParentStockLocationID', "usp_processstocklocation_deliverypalletparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
 
 -- Silos/StockLocation_DispatchLayerList
 CREATE TYPE dbo."usp_getstocklocation_dispatchlayerlist_row" AS ("assetcount" integer, "dispatchlayercompletedtext" text, "dispatchpalletstocklocationid" integer, "isactive" boolean, "isdispatchlayercomplete" boolean, "isnotdispatchlayercomplete" boolean, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "stocklocationno" integer, "assettypename" text);
@@ -12542,29 +12316,12 @@ RETURNS SETOF dbo."usp_getstocklocation_dispatchpalletlist_row" LANGUAGE sql STA
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_DispatchPalletParentStockLocationID
-CREATE FUNCTION dbo."usp_processstocklocation_dispatchpalletparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DispatchPalletParentStockLocationID', "usp_processstocklocation_dispatchpalletparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/StockLocation_EmptyStockCage
 CREATE FUNCTION dbo."usp_processstocklocation_emptystockcage"("stockcagestocklocationid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_EmptyStockCage', NULL, '@StockCageStockLocationID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_GenerateStockCage
-CREATE FUNCTION dbo."usp_processstocklocation_generatestockcage"("assetid" integer DEFAULT NULL, "assetmatchtypeid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "hascheckinphoto" boolean DEFAULT NULL, "layercount" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationname" text DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_GenerateStockCage', NULL, '@AssetID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetMatchTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@AssetModelID=' || coalesce($3::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($4::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($5::text, 'NULL') || ', ' || '@HasCheckInPhoto=' || coalesce($6::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($11::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($12::text, 'NULL') || ', ' || '@ReturnReasonID=' || coalesce($13::text, 'NULL'));
 END $$;
 
 -- Silos/StockLocation_HandlingUnit
@@ -12639,15 +12396,6 @@ RETURNS SETOF dbo."usp_getstocklocation_handlingunitlist_row" LANGUAGE sql STABL
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_HandlingUnitParentStockLocationID
-CREATE FUNCTION dbo."usp_processstocklocation_handlingunitparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_HandlingUnitParentStockLocationID', "usp_processstocklocation_handlingunitparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/StockLocation_ItemList
 CREATE TYPE dbo."usp_getstocklocation_itemlist_row" AS ("assetcount" integer, "hasasset" boolean, "isdispatchpallet" boolean, "ishandlingunit" boolean, "isnotdeliverypallet" boolean, "isstockcage" boolean, "itemstocklocationid" integer, "itemstocklocationname" text, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "stocklocationtypeid" integer, "stocklocationtypename" text, "hasnoasset" boolean, "locationid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_itemlist"("hasasset" boolean DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "stocklocationtypeid" integer DEFAULT NULL, "hasnoasset" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL)
@@ -12721,30 +12469,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_Overnight', NULL, NULL);
 END $$;
-
--- Silos/StockLocation_SimpleList
-CREATE TYPE dbo."usp_getstocklocation_simplelist_row" AS ("locationid" integer, "stocklocationid" integer, "salesorderid" integer, "isactive" boolean, "stocklocationname" text, "parentstocklocationname" text, "locationname" text, "stocklocationtypename" text, "parentparentstocklocationname" text, "stocklocationtypeid" integer, "isparenthandlingunit" boolean, "ishandlingunit" boolean, "isinternal" boolean, "ismoveable" boolean);
-CREATE FUNCTION dbo."usp_getstocklocation_simplelist"("stocklocationid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."locationid",
-           t."stocklocationid",
-           t."salesorderid",
-           t."isactive",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."parentstocklocationname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
-           t."parentparentstocklocationname",
-           t."stocklocationtypeid",
-           t."isparenthandlingunit",
-           t."ishandlingunit",
-           t."isinternal",
-           t."ismoveable"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
-      AND (NOT coalesce($2, false) OR t."isactive")
-    ORDER BY t."stocklocationid"
-$$;
 
 -- Silos/StockLocation_StockCage
 CREATE TYPE dbo."usp_getstocklocation_stockcage_row" AS ("layercount" integer, "locationid" integer, "locationname" text, "stockcageassettypename" text, "stockcageservicecontractid" integer, "stockcageservicecontractname" text, "stocklocationid" integer, "assetcount" integer, "stockcageassetmodelname" text, "stockcageassetstatusname" text, "stocklocationname" text, "isactive" boolean, "stockcagestocklocationid" integer, "stockcageassetstatustrafficlightid" integer, "isstockcageforeignasset" boolean, "assetmovementcount" integer, "stockcagemovementcount" integer, "stockcagefailurecategoryname" text, "stockcagemodelgroupname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "handlingunitstocklocationname" text, "stocklocationstocklocationname" text, "stockcageassetmodelid" integer, "stockcageassetstatusid" integer, "stockcagefailurecategoryid" integer, "stockcagemodelgroupid" integer, "isallcriticalfailwithwarranty" boolean, "stocklocationstatusname" text, "trafficlightid" integer, "isclosed" boolean, "isempty" boolean, "iscomplete" boolean, "ischeckedinservicecontractreq" boolean, "isnotclosed" boolean, "assettypeid" integer, "dispatchorderid" integer, "closedtext" text, "completedtext" text, "addedtext" text, "isstockcagerepatriation" boolean, "stockcageownerclientid" integer, "stockcageownerclientname" text, "stockcagereturnreasonid" integer, "stockcagereturnreasonname" text, "isgasregulator" boolean);
@@ -12995,25 +12719,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagemixedassetlist_row" LANGUAGE sq
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_StockCageParentStockLocationID
-CREATE FUNCTION dbo."usp_processstocklocation_stockcageparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_StockCageParentStockLocationID', "usp_processstocklocation_stockcageparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_StockCageSearch
-CREATE TYPE dbo."usp_getstocklocation_stockcagesearch_row" AS ("isinternal" boolean, "stockcagestocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_stockcagesearch"()
-RETURNS SETOF dbo."usp_getstocklocation_stockcagesearch_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isinternal",
-           t."stockcagestocklocationname"
-    FROM dbo."stocklocation" t
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_StockCageSimpleList
 CREATE TYPE dbo."usp_getstocklocation_stockcagesimplelist_row" AS ("handlingunitstocklocationid" integer, "stocklocationid" integer, "stocklocationname" text);
 CREATE FUNCTION dbo."usp_getstocklocation_stockcagesimplelist"()
@@ -13042,20 +12747,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stocklayerlist_row" LANGUAGE sql STABLE 
            t."stockcagestocklocationname",
            t."stocklayerstocklocationname",
            t."stocklocationno"
-    FROM dbo."stocklocation" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-      AND ($2 IS NULL OR t."stockcagestocklocationid" = $2)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_StockLayerSimpleList
-CREATE TYPE dbo."usp_getstocklocation_stocklayersimplelist_row" AS ("isactive" boolean, "stockcagestocklocationid" integer, "stocklocationid" integer, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_stocklayersimplelist"("isactive" boolean DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_stocklayersimplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isactive",
-           t."stockcagestocklocationid",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
     FROM dbo."stocklocation" t
     WHERE (NOT coalesce($1, false) OR t."isactive")
       AND ($2 IS NULL OR t."stockcagestocklocationid" = $2)

@@ -1,0 +1,317 @@
+-- Stock locations (issue 18): stock cages and their layers, handling units, delivery pallets and where they
+-- stand, written by hand (Silos/StockLocation_*). A stock location is named by its type and number: a
+-- cage "C12", its layers "1".."n" (shown "C12 - L3"), a handling unit "H5", a delivery pallet "D7", a
+-- dispatch pallet "P9", a warehouse place by its own text (StockLocationNoText). Assets stand in a cage's
+-- layer (Asset/SalesOrderLine StockCageStockLocationID, StockLayerStockLocationID); a cage stands in a
+-- handling unit or a warehouse place (ParentStockLocationID). Messages starting with '*' are shown to the
+-- user as they are. 210_functions_silos.sql leaves these procedures to this file.
+
+ALTER TABLE dbo.stocklocation ADD COLUMN IF NOT EXISTS stocklocationname text GENERATED ALWAYS AS (
+    CASE stocklocationtypeid WHEN 2 THEN 'D' || stocklocationid WHEN 3 THEN 'C' || stocklocationid
+        WHEN 4 THEN stocklocationno::text WHEN 7 THEN 'H' || stocklocationid WHEN 8 THEN 'P' || stocklocationid
+        WHEN 9 THEN stocklocationno::text ELSE coalesce(stocklocationnotext, 'L' || stocklocationid) END) STORED;
+
+-- A stock location's full name: a layer as "C12 - L3", any other by its name.
+CREATE FUNCTION dbo.stocklocation_fullname(id integer) RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT CASE WHEN s.stocklocationtypeid IN (4, 9) THEN c.stocklocationname || ' - L' || s.stocklocationname
+                ELSE s.stocklocationname END
+    FROM dbo.stocklocation s LEFT JOIN dbo.stocklocation c ON c.stocklocationid = s.parentstocklocationid
+    WHERE s.stocklocationid = $1
+$$;
+
+-- The cage of that name (any location when LocationID is NULL).
+CREATE FUNCTION dbo.stocklocation_stockcageid(name text, locationid integer DEFAULT NULL) RETURNS integer
+LANGUAGE sql STABLE AS $$
+    SELECT s.stocklocationid FROM dbo.stocklocation s
+    WHERE s.stocklocationtypeid = 3 AND upper(s.stocklocationname) = upper(btrim($1)) AND ($2 IS NULL OR s.locationid = $2)
+$$;
+
+-- Recounts a cage and its layers from the assets standing in them; an empty cage is Empty, else In Use
+-- (Complete and Closed stay).
+CREATE FUNCTION dbo.stocklocation_calctotals(stockcageid integer) RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.stocklocation s SET assetcount = (SELECT count(*)::int FROM dbo.asset a
+            WHERE a.stocklayerstocklocationid = s.stocklocationid AND a.isinstock),
+        hasasset = EXISTS (SELECT 1 FROM dbo.asset a WHERE a.stocklayerstocklocationid = s.stocklocationid AND a.isinstock),
+        stocklocationstatusid = CASE WHEN s.isstocklayercomplete THEN 3
+            WHEN EXISTS (SELECT 1 FROM dbo.asset a WHERE a.stocklayerstocklocationid = s.stocklocationid AND a.isinstock) THEN 5 ELSE 4 END
+    WHERE s.parentstocklocationid = $1 AND s.stocklocationtypeid = 4;
+    UPDATE dbo.stocklocation s SET assetcount = (SELECT count(*)::int FROM dbo.asset a
+            WHERE a.stockcagestocklocationid = s.stocklocationid AND a.isinstock),
+        stocklocationstatusid = CASE WHEN coalesce(s.isclosed, false) THEN 7 WHEN coalesce(s.iscomplete, false) THEN 3
+            WHEN EXISTS (SELECT 1 FROM dbo.asset a WHERE a.stockcagestocklocationid = s.stocklocationid AND a.isinstock) THEN 5
+            ELSE 4 END
+    WHERE s.stocklocationid = $1;
+    UPDATE dbo.stocklocation s SET hasasset = s.assetcount > 0, hasnoasset = s.assetcount = 0, isempty = s.assetcount = 0
+    WHERE s.stocklocationid = $1;
+$$;
+
+-- A new cage with its layers, in the warehouse place or handling unit named.
+CREATE FUNCTION dbo.stocklocation_addstockcage(locationid integer, layercount integer, parentname text) RETURNS integer
+LANGUAGE plpgsql AS $$
+DECLARE v_id integer; v_parent integer;
+BEGIN
+    IF coalesce($2, 0) < 1 THEN
+        RAISE EXCEPTION '*A Stock Cage needs at least one layer';
+    END IF;
+    IF nullif(btrim($3), '') IS NOT NULL THEN
+        v_parent := dbo.stocklocation_parentid($3);
+    END IF;
+    INSERT INTO dbo.stocklocation AS s (stocklocationtypeid, isstockcage, locationid, layercount, stockcagedefaultlayercount,
+            parentstocklocationid, isactive, isnotactive, isclosed, isnotclosed, iscomplete, assetcount, isempty, hasnoasset,
+            hasasset, stocklocationstatusid, addeddatetime, ismoveable)
+    VALUES (3, true, $1, $2, $2, v_parent, true, false, false, true, false, 0, true, true, false, 4, localtimestamp, true)
+    RETURNING s.stocklocationid INTO v_id;
+    UPDATE dbo.stocklocation s SET stocklocationno = v_id, stockcagestocklocationid = v_id WHERE s.stocklocationid = v_id;
+    INSERT INTO dbo.stocklocation (stocklocationtypeid, stocklocationno, parentstocklocationid, stockcagestocklocationid,
+            locationid, isactive, assetcount, hasasset, isstocklayercomplete, isnotstocklayercomplete, stocklocationstatusid)
+    SELECT 4, n, v_id, v_id, $1, true, 0, false, false, true, 4 FROM generate_series(1, $2) n;
+    INSERT INTO dbo.stocklocationmovement (itemstocklocationid, movementtypeid, tostocklocationstocklocationid, tolocationid,
+            isstockcage, addeddatetime, addeddate)
+    VALUES (v_id, 9, v_parent, $1, true, localtimestamp, current_date);
+    RETURN v_id;
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessStockLocation_AddStockCage(consignmentclientid integer DEFAULT NULL, layercount integer DEFAULT NULL,
+        locationid integer DEFAULT NULL, isinternal boolean DEFAULT NULL, isstockcageforeignasset boolean DEFAULT NULL,
+        stockcageassetmodelid integer DEFAULT NULL, stockcageassetstatusid integer DEFAULT NULL,
+        stockcagefailurecategoryid integer DEFAULT NULL, stockcagemodelgroupid integer DEFAULT NULL,
+        stockcageservicecontractid integer DEFAULT NULL, INOUT stockcagestocklocationid integer DEFAULT NULL,
+        parentstocklocationname text DEFAULT NULL, assettypeid integer DEFAULT NULL, isstockcagerepatriation boolean DEFAULT NULL,
+        stockcageownerclientid integer DEFAULT NULL, stockcagereturnreasonid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+DECLARE v_id integer := dbo.stocklocation_addstockcage($3, $2, $12);
+BEGIN
+    UPDATE dbo.stocklocation s SET consignmentclientid = $1, isinternal = coalesce($4, false), isnotinternal = NOT coalesce($4, false),
+        isstockcageforeignasset = coalesce($5, false), stockcageassetmodelid = $6, stockcageassetstatusid = $7,
+        stockcagefailurecategoryid = $8, stockcagemodelgroupid = $9, stockcageservicecontractid = $10, assettypeid = $13,
+        isstockcagerepatriation = coalesce($14, false), stockcageownerclientid = $15, stockcagereturnreasonid = $16
+    WHERE s.stocklocationid = v_id;
+    usp_ProcessStockLocation_AddStockCage.stockcagestocklocationid := v_id;
+END $$;
+
+-- Check-in's new cage for an asset that no suggested cage fits: the cage takes the asset's attributes.
+CREATE FUNCTION dbo.usp_ProcessStockLocation_GenerateStockCage(assetid integer DEFAULT NULL, assetmatchtypeid integer DEFAULT NULL,
+        assetmodelid integer DEFAULT NULL, assettypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL,
+        hascheckinphoto boolean DEFAULT NULL, layercount integer DEFAULT NULL, locationid integer DEFAULT NULL,
+        parentstocklocationname text DEFAULT NULL, salesorderid integer DEFAULT NULL, servicecontractid integer DEFAULT NULL,
+        ownerclientid integer DEFAULT NULL, returnreasonid integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+DECLARE v_id integer := dbo.stocklocation_addstockcage($8, $7, $9);
+BEGIN
+    UPDATE dbo.stocklocation s SET assetmatchtypeid = $2, stockcageassetmodelid = $3, assetmodelid = $3, assettypeid = $4,
+        consignmentclientid = $5, hascheckinphoto = coalesce($6, false), salesorderid = $10, stockcageservicecontractid = $11,
+        servicecontractid = $11, stockcageownerclientid = $12, ownerclientid = $12, stockcagereturnreasonid = $13,
+        returnreasonid = $13, isinternal = false, isnotinternal = true
+    WHERE s.stocklocationid = v_id;
+END $$;
+
+-- Marks a layer of a cage complete (Undo: not complete). An unknown cage or layer, a layer complete
+-- already (or not, for Undo) and an empty layer are refused.
+CREATE FUNCTION dbo.usp_ProcessStockLocation_CompleteStockLayer(undo boolean DEFAULT NULL, stockcagestocklocationname text DEFAULT NULL,
+        stocklayerstocklocationname text DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE v_cage integer := dbo.stocklocation_stockcageid($2); v_layer dbo.stocklocation;
+BEGIN
+    IF v_cage IS NULL THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' does not exist', $2;
+    END IF;
+    SELECT * INTO v_layer FROM dbo.stocklocation s
+    WHERE s.parentstocklocationid = v_cage AND s.stocklocationtypeid = 4 AND s.stocklocationname = btrim($3);
+    IF v_layer.stocklocationid IS NULL THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' has no layer ''%''', $2, $3;
+    END IF;
+    IF coalesce($1, false) THEN
+        IF NOT coalesce(v_layer.isstocklayercomplete, false) THEN
+            RAISE EXCEPTION '*''% - L%'' is not complete', $2, $3;
+        END IF;
+    ELSE
+        IF coalesce(v_layer.isstocklayercomplete, false) THEN
+            RAISE EXCEPTION '*''% - L%'' is already complete', $2, $3;
+        END IF;
+        IF NOT EXISTS (SELECT 1 FROM dbo.asset a WHERE a.stocklayerstocklocationid = v_layer.stocklocationid AND a.isinstock) THEN
+            RAISE EXCEPTION '*''% - L%'' is empty and cannot be marked as complete', $2, $3;
+        END IF;
+    END IF;
+    UPDATE dbo.stocklocation s SET isstocklayercomplete = NOT coalesce($1, false), isnotstocklayercomplete = coalesce($1, false),
+        stocklayercompletedtext = CASE WHEN coalesce($1, false) THEN NULL ELSE to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') END,
+        stocklocationstatusid = CASE WHEN coalesce($1, false) THEN 5 ELSE 3 END
+    WHERE s.stocklocationid = v_layer.stocklocationid;
+END $$;
+
+-- Completes a cage: every layer holding assets is complete, and no asset can be added.
+CREATE FUNCTION dbo.usp_ProcessStockLocation_CompleteStockCage(locationid integer DEFAULT NULL, stockcagestocklocationname text DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE v_cage integer := dbo.stocklocation_stockcageid($2, $1);
+BEGIN
+    IF v_cage IS NULL THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' does not exist', $2;
+    END IF;
+    IF NOT EXISTS (SELECT 1 FROM dbo.asset a WHERE a.stockcagestocklocationid = v_cage AND a.isinstock) THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' is empty and cannot be completed', $2;
+    END IF;
+    UPDATE dbo.stocklocation s SET isstocklayercomplete = true, isnotstocklayercomplete = false, stocklocationstatusid = 3
+    WHERE s.parentstocklocationid = v_cage AND s.stocklocationtypeid = 4 AND s.assetcount > 0;
+    UPDATE dbo.stocklocation s SET iscomplete = true, completedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
+    WHERE s.stocklocationid = v_cage;
+    PERFORM dbo.stocklocation_calctotals(v_cage);
+END $$;
+
+-- Closes a cage (Undo: reopens it); a closed cage takes no more assets.
+CREATE FUNCTION dbo.usp_ProcessStockLocation_CloseStockCage(locationid integer DEFAULT NULL, stockcagestocklocationname text DEFAULT NULL,
+        undo boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE v_cage integer := dbo.stocklocation_stockcageid($2, $1);
+BEGIN
+    IF v_cage IS NULL THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' does not exist', $2;
+    END IF;
+    UPDATE dbo.stocklocation s SET isclosed = NOT coalesce($3, false), isnotclosed = coalesce($3, false),
+        closedtext = CASE WHEN coalesce($3, false) THEN NULL ELSE to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') END,
+        iscomplete = CASE WHEN coalesce($3, false) THEN false ELSE s.iscomplete END
+    WHERE s.stocklocationid = v_cage;
+    PERFORM dbo.stocklocation_calctotals(v_cage);
+END $$;
+
+-- Adds HandlingUnitCount handling units; the last one's ID comes back.
+CREATE FUNCTION dbo.usp_ProcessStockLocation_BatchAddHandlingUnit(consignmentclientid integer DEFAULT NULL,
+        handlingunitcount integer DEFAULT NULL, isinternal boolean DEFAULT NULL, locationid integer DEFAULT NULL,
+        parentstocklocationid integer DEFAULT NULL, INOUT handlingunitstocklocationid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF coalesce($2, 0) < 1 THEN
+        RAISE EXCEPTION '*Please enter the number of Handling Units to add';
+    END IF;
+    FOR i IN 1 .. $2 LOOP
+        INSERT INTO dbo.stocklocation AS s (stocklocationtypeid, ishandlingunit, consignmentclientid, isinternal, isnotinternal,
+                locationid, parentstocklocationid, isactive, isnotactive, stocklocationstatusid, addeddatetime, ismoveable)
+        VALUES (7, true, $1, coalesce($3, false), NOT coalesce($3, false), $4, $5, true, false, 4, localtimestamp, true)
+        RETURNING s.stocklocationid INTO usp_ProcessStockLocation_BatchAddHandlingUnit.handlingunitstocklocationid;
+        UPDATE dbo.stocklocation s SET stocklocationno = s.stocklocationid, handlingunitstocklocationid = s.stocklocationid
+        WHERE s.stocklocationid = usp_ProcessStockLocation_BatchAddHandlingUnit.handlingunitstocklocationid;
+    END LOOP;
+END $$;
+
+-- Moves a stock item (cage, handling unit, delivery or dispatch pallet) into the place or handling unit
+-- given (by ID, else only to LocationID), records the movement (with its transfer list), and takes what
+-- stands in it along.
+CREATE FUNCTION dbo.stocklocation_move(parentid integer, id integer, typeid integer, tolocationid integer DEFAULT NULL,
+        picklistid integer DEFAULT NULL) RETURNS void LANGUAGE plpgsql AS $$
+DECLARE v_item dbo.stocklocation; v_parent dbo.stocklocation; v_location integer;
+BEGIN
+    SELECT * INTO v_item FROM dbo.stocklocation s WHERE s.stocklocationid = $2;
+    IF v_item.stocklocationid IS NULL OR v_item.stocklocationtypeid <> coalesce($3, v_item.stocklocationtypeid) THEN
+        RAISE EXCEPTION '*The stock item to move does not exist';
+    END IF;
+    SELECT * INTO v_parent FROM dbo.stocklocation s WHERE s.stocklocationid = $1;
+    IF v_parent.stocklocationid = v_item.stocklocationid OR (v_item.stocklocationtypeid = 7 AND v_parent.stocklocationtypeid = 7) THEN
+        RAISE EXCEPTION '*''%'' cannot be moved into ''%''', v_item.stocklocationname, v_parent.stocklocationname;
+    END IF;
+    v_location := coalesce(v_parent.locationid, $4, v_item.locationid);
+    INSERT INTO dbo.stocklocationmovement (itemstocklocationid, movementtypeid, fromstocklocationstocklocationid, fromlocationid,
+            tostocklocationstocklocationid, tolocationid, isstockcage, ishandlingunit, isdeliverypallet, isdispatchpallet,
+            itemstocklocationtypeid, picklistid, haspicklistid, addeddatetime, addeddate)
+    VALUES (v_item.stocklocationid, 2, v_item.parentstocklocationid, v_item.locationid, v_parent.stocklocationid, v_location,
+            v_item.stocklocationtypeid = 3, v_item.stocklocationtypeid = 7, v_item.stocklocationtypeid = 2,
+            v_item.stocklocationtypeid = 8, v_item.stocklocationtypeid, $5, CASE WHEN $5 IS NOT NULL THEN 1 ELSE 0 END,
+            localtimestamp, current_date);
+    UPDATE dbo.stocklocation s SET parentstocklocationid = v_parent.stocklocationid, parentstocklocationname = v_parent.stocklocationname,
+        locationid = v_location, handlingunitstocklocationid = CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
+        isparenthandlingunit = coalesce(v_parent.stocklocationtypeid = 7, false)
+    WHERE s.stocklocationid = v_item.stocklocationid;
+    -- what stands in the item (layers, cages of a handling unit, their assets) moves with it
+    UPDATE dbo.stocklocation s SET locationid = v_location
+    WHERE s.parentstocklocationid = v_item.stocklocationid OR s.parentstocklocationid IN
+        (SELECT c.stocklocationid FROM dbo.stocklocation c WHERE c.parentstocklocationid = v_item.stocklocationid);
+    UPDATE dbo.asset a SET locationid = v_location, parentstocklocationfullname = coalesce(v_parent.stocklocationname, a.parentstocklocationfullname),
+        handlingunitstocklocationid = CASE WHEN v_item.stocklocationtypeid = 7 THEN v_item.stocklocationid
+            WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
+        isinhandlingunit = v_item.stocklocationtypeid = 7 OR coalesce(v_parent.stocklocationtypeid = 7, false)
+    WHERE a.isinstock AND (a.stockcagestocklocationid = v_item.stocklocationid OR a.stockcagestocklocationid IN
+        (SELECT c.stocklocationid FROM dbo.stocklocation c WHERE c.parentstocklocationid = v_item.stocklocationid));
+    UPDATE dbo.salesorderline x SET locationid = a.locationid FROM dbo.asset a
+    WHERE a.salesorderlineid = x.salesorderlineid AND a.locationid IS DISTINCT FROM x.locationid;
+END $$;
+
+-- The warehouse place or handling unit of that name, for Move Stock Item.
+CREATE FUNCTION dbo.stocklocation_parentid(name text) RETURNS integer LANGUAGE plpgsql STABLE AS $$
+DECLARE v_id integer;
+BEGIN
+    SELECT s.stocklocationid INTO v_id FROM dbo.stocklocation s
+    WHERE upper(s.stocklocationname) = upper(btrim($1)) AND s.stocklocationtypeid IN (1, 5, 7);
+    IF v_id IS NULL THEN
+        RAISE EXCEPTION '*Stock Location/Handling Unit ''%'' does not exist', $1;
+    END IF;
+    RETURN v_id;
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessStockLocation_StockCageParentStockLocationID(parentstocklocationname text DEFAULT NULL, stocklocationid integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$ SELECT dbo.stocklocation_move(dbo.stocklocation_parentid($1), $2, 3) $$;
+CREATE FUNCTION dbo.usp_ProcessStockLocation_HandlingUnitParentStockLocationID(parentstocklocationname text DEFAULT NULL, stocklocationid integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$ SELECT dbo.stocklocation_move(dbo.stocklocation_parentid($1), $2, 7) $$;
+CREATE FUNCTION dbo.usp_ProcessStockLocation_DeliveryPalletParentStockLocationID(parentstocklocationname text DEFAULT NULL, stocklocationid integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$ SELECT dbo.stocklocation_move(dbo.stocklocation_parentid($1), $2, 2) $$;
+CREATE FUNCTION dbo.usp_ProcessStockLocation_DispatchPalletParentStockLocationID(parentstocklocationname text DEFAULT NULL, stocklocationid integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$ SELECT dbo.stocklocation_move(dbo.stocklocation_parentid($1), $2, 8) $$;
+
+-- Completes the check-in of a delivery pallet (Undo: reopens it): a completed pallet is no longer active.
+CREATE FUNCTION dbo.usp_ProcessStockLocation_DeliveryPalletCheckIn(undo boolean DEFAULT NULL, deliverypalletstocklocationid integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    UPDATE dbo.stocklocation s SET isdeliverypalletcheckedin = NOT coalesce($1, false), isactive = coalesce($1, false),
+        isnotactive = NOT coalesce($1, false), stocklocationstatusid = CASE WHEN coalesce($1, false) THEN 2 ELSE 3 END
+    WHERE s.stocklocationid = $2 AND s.stocklocationtypeid = 2;
+    IF NOT FOUND THEN
+        RAISE EXCEPTION '*Delivery Pallet % does not exist', $2;
+    END IF;
+END $$;
+
+-- The check-in modes of a consignment order, kept on the order and on its delivery pallets.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderMode_Update(isdisposalcheckinanddestroy boolean DEFAULT NULL,
+        istriagecheckinandprocess boolean DEFAULT NULL, salesorderid integer DEFAULT NULL, isnotcheckinphotoreq boolean DEFAULT NULL,
+        isgasregulatorcheckin boolean DEFAULT NULL, deliverypalletstocklocationid integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.stocklocation s SET isdisposalcheckinanddestroy = coalesce($1, false), istriagecheckinandprocess = coalesce($2, false),
+        isnotcheckinphotoreq = coalesce($4, false), isgasregulatorcheckin = coalesce($5, false)
+    WHERE s.stocklocationtypeid = 2 AND (s.salesorderid = $3 OR s.stocklocationid = $6);
+$$;
+
+-- Lists whose names the generated forms could not give.
+CREATE FUNCTION dbo.usp_GetStockLocation_StockCageSearch(stockcagestocklocationname text DEFAULT NULL)
+RETURNS TABLE(isinternal boolean, stockcagestocklocationid integer)
+LANGUAGE sql STABLE AS $$
+    SELECT coalesce(s.isinternal, false), s.stocklocationid
+    FROM dbo.stocklocation s WHERE s.stocklocationid = dbo.stocklocation_stockcageid($1)
+$$;
+
+CREATE TYPE dbo.usp_getstocklocation_simplelist_row AS (locationid integer, stocklocationid integer, salesorderid integer,
+    isactive boolean, stocklocationname text, parentstocklocationname text, locationname text, stocklocationtypename text,
+    parentparentstocklocationname text, stocklocationtypeid integer, isparenthandlingunit boolean, ishandlingunit boolean,
+    isinternal boolean, ismoveable boolean);
+CREATE FUNCTION dbo.usp_GetStockLocation_SimpleList(stocklocationid integer DEFAULT NULL, isactive boolean DEFAULT NULL,
+        stocklocationname text DEFAULT NULL)
+RETURNS SETOF dbo.usp_getstocklocation_simplelist_row LANGUAGE sql STABLE AS $$
+    SELECT s.locationid, s.stocklocationid, s.salesorderid, coalesce(s.isactive, true), s.stocklocationname, p.stocklocationname,
+           l.locationname, t.stocklocationtypename, pp.stocklocationname, s.stocklocationtypeid, coalesce(p.stocklocationtypeid = 7, false),
+           s.stocklocationtypeid = 7, coalesce(s.isinternal, false), s.stocklocationtypeid IN (2, 3, 7, 8)
+    FROM dbo.stocklocation s
+    LEFT JOIN dbo.stocklocation p ON p.stocklocationid = s.parentstocklocationid
+    LEFT JOIN dbo.stocklocation pp ON pp.stocklocationid = p.parentstocklocationid
+    LEFT JOIN dbo.location l ON l.locationid = s.locationid
+    LEFT JOIN dbo.stocklocationtype t ON t.stocklocationtypeid = s.stocklocationtypeid
+    WHERE ($1 IS NULL OR s.stocklocationid = $1) AND (NOT coalesce($2, false) OR coalesce(s.isactive, true))
+      AND ($3 IS NULL OR upper(s.stocklocationname) = upper(btrim($3)))
+      AND s.stocklocationtypeid NOT IN (4, 9)
+    ORDER BY s.stocklocationid
+$$;
+
+CREATE TYPE dbo.usp_getstocklocation_stocklayersimplelist_row AS (isactive boolean, stockcagestocklocationid integer,
+    stocklocationid integer, stocklocationname text);
+CREATE FUNCTION dbo.usp_GetStockLocation_StockLayerSimpleList(isactive boolean DEFAULT NULL, stockcagestocklocationid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getstocklocation_stocklayersimplelist_row LANGUAGE sql STABLE AS $$
+    SELECT coalesce(s.isactive, true), s.parentstocklocationid, s.stocklocationid, s.stocklocationname
+    FROM dbo.stocklocation s
+    WHERE s.stocklocationtypeid = 4 AND ($2 IS NULL OR s.parentstocklocationid = $2) AND (NOT coalesce($1, false) OR coalesce(s.isactive, true))
+    ORDER BY s.parentstocklocationid, s.stocklocationno
+$$;

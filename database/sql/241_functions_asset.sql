@@ -1,0 +1,213 @@
+-- Assets (issue 18): where a checked-in asset stands, its order's totals, its processing steps, its type and
+-- storage, written by hand. Check-in (220) records the cage and layer names on the order line; the line's
+-- CalcTotals puts the asset there (Asset/SalesOrderLine StockCage/StockLayerStockLocationID, a Movement row
+-- when it moves) and recounts the cage. 210_functions_silos.sql leaves these procedures to this file.
+
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderlineid integer DEFAULT NULL, isovernight boolean DEFAULT NULL,
+        dispatchorderid integer DEFAULT NULL, assetid integer DEFAULT NULL, isupdated boolean DEFAULT NULL, salesorderid integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE l record; v_cage integer; v_layer integer; v_old integer; v_oldcage integer;
+BEGIN
+    FOR l IN SELECT x.* FROM dbo.salesorderline x
+             WHERE (x.salesorderlineid = $1 OR x.assetid = $4 OR x.salesorderid = $6 OR x.dispatchorderid = $3)
+               AND x.checkedindate IS NOT NULL LOOP
+        v_cage := dbo.stocklocation_stockcageid(l.stockcagestocklocationname);
+        SELECT s.stocklocationid INTO v_layer FROM dbo.stocklocation s
+        WHERE s.parentstocklocationid = v_cage AND s.stocklocationtypeid = 4 AND s.stocklocationname = btrim(l.stocklayerstocklocationname);
+        IF v_cage IS NOT NULL AND v_layer IS NULL THEN
+            RAISE EXCEPTION '*Stock Cage ''%'' has no layer ''%''', l.stockcagestocklocationname, l.stocklayerstocklocationname;
+        END IF;
+        SELECT a.stocklayerstocklocationid, a.stockcagestocklocationid INTO v_old, v_oldcage FROM dbo.asset a WHERE a.assetid = l.assetid;
+        IF v_layer IS DISTINCT FROM v_old AND v_layer IS NOT NULL THEN
+            IF EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage AND (s.isclosed OR s.iscomplete))
+               OR EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationid = v_layer AND s.isstocklayercomplete) THEN
+                RAISE EXCEPTION '*''% - L%'' is complete and takes no more assets', l.stockcagestocklocationname, l.stocklayerstocklocationname;
+            END IF;
+            INSERT INTO dbo.movement (assetid, salesorderlineid, salesorderid, movementtypeid, fromstocklocationfullname,
+                    tostocklocationfullname, tostocklocationid, toparentstocklocationid, istostocklayer, stockcagestocklocationid,
+                    assetserialno, addeddatetime)
+            VALUES (l.assetid, l.salesorderlineid, l.salesorderid, CASE WHEN v_old IS NULL THEN 1 ELSE 2 END,
+                    coalesce(dbo.stocklocation_fullname(v_old), (SELECT d.stocklocationname FROM dbo.stocklocation d
+                        WHERE d.stocklocationid = l.deliverypalletstocklocationid)),
+                    dbo.stocklocation_fullname(v_layer), v_layer, v_cage, true, v_cage, l.assetserialno, localtimestamp);
+        END IF;
+        UPDATE dbo.asset a SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
+            isinstock = v_layer IS NOT NULL, isstocklayer = v_layer IS NOT NULL,
+            instockstockcagestocklocationid = v_cage, instockstocklocationname = dbo.stocklocation_fullname(v_layer),
+            instockstocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
+            instockstocklayerstocklocationname = l.stocklayerstocklocationname,
+            stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer), stocklocationfullname = dbo.stocklocation_fullname(v_layer),
+            locationid = coalesce((SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage), a.locationid),
+            assetstatusid = coalesce(a.assetstatusid, 9), salesorderlineid = l.salesorderlineid, hascheckinphoto = l.filerefid IS NOT NULL
+        WHERE a.assetid = l.assetid;
+        UPDATE dbo.salesorderline x SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
+            isinstock = v_layer IS NOT NULL, stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
+            instockstocklocationname = dbo.stocklocation_fullname(v_layer), hascheckinphoto = x.filerefid IS NOT NULL,
+            assetstatusid = (SELECT a.assetstatusid FROM dbo.asset a WHERE a.assetid = x.assetid)
+        WHERE x.salesorderlineid = l.salesorderlineid;
+        IF v_cage IS NOT NULL THEN PERFORM dbo.stocklocation_calctotals(v_cage); END IF;
+        IF v_oldcage IS DISTINCT FROM v_cage AND v_oldcage IS NOT NULL THEN PERFORM dbo.stocklocation_calctotals(v_oldcage); END IF;
+    END LOOP;
+END $$;
+
+-- An order's totals from its lines and delivery pallets (and its lines' own totals first).
+CREATE FUNCTION dbo.usp_ProcessSalesOrder_CalcTotals(salesorderid integer DEFAULT NULL, dispatchorderid integer DEFAULT NULL,
+        prevstockcagestocklocationid integer DEFAULT NULL, salesorderloadid integer DEFAULT NULL, isupdated boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderid => $1, dispatchorderid => $2);
+    IF $3 IS NOT NULL THEN PERFORM dbo.stocklocation_calctotals($3); END IF;
+    UPDATE dbo.stocklocation s SET salesorderlinecount = (SELECT count(*)::int FROM dbo.salesorderline x
+        WHERE x.deliverypalletstocklocationid = s.stocklocationid)
+    WHERE s.stocklocationtypeid = 2 AND s.salesorderid = $1;
+    UPDATE dbo.salesorder o SET
+        salesorderlinecheckedincount = (SELECT count(*)::int FROM dbo.salesorderline x WHERE x.salesorderid = o.salesorderid AND x.checkedindate IS NOT NULL),
+        salesorderlinenotcheckedincount = (SELECT count(*)::int FROM dbo.salesorderline x WHERE x.salesorderid = o.salesorderid AND x.checkedindate IS NULL),
+        salesorderlinealloriginalassetcount = (SELECT count(*)::int FROM dbo.salesorderline x WHERE x.salesorderid = o.salesorderid),
+        hassalesorderline = EXISTS (SELECT 1 FROM dbo.salesorderline x WHERE x.salesorderid = o.salesorderid),
+        hasnomissingsalesorderline = NOT EXISTS (SELECT 1 FROM dbo.salesorderline x WHERE x.salesorderid = o.salesorderid AND x.checkedindate IS NULL),
+        hasmissingasset = EXISTS (SELECT 1 FROM dbo.salesorderline x WHERE x.salesorderid = o.salesorderid AND x.checkedindate IS NULL),
+        hasnoforeignassetsalesorderline = NOT EXISTS (SELECT 1 FROM dbo.salesorderline x WHERE x.salesorderid = o.salesorderid AND x.isforeignasset),
+        deliverypalletcount = (SELECT count(*)::int FROM dbo.stocklocation s WHERE s.stocklocationtypeid = 2 AND s.salesorderid = o.salesorderid),
+        hasalldeliverypalletcheckedin = NOT EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationtypeid = 2
+            AND s.salesorderid = o.salesorderid AND NOT coalesce(s.isdeliverypalletcheckedin, false)),
+        hasprocessedasset = EXISTS (SELECT 1 FROM dbo.assetserviceitem i JOIN dbo.salesorderline x ON x.salesorderlineid = i.salesorderlineid
+            WHERE x.salesorderid = o.salesorderid AND i.processeddatetime IS NOT NULL)
+    WHERE o.salesorderid = $1;
+END $$;
+
+-- Completes (Undo: reopens) the check-in of a consignment order.
+CREATE FUNCTION dbo.usp_ProcessSalesOrder_CheckIn(salesorderid integer DEFAULT NULL, undo boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    IF NOT coalesce($2, false) AND NOT EXISTS (SELECT 1 FROM dbo.salesorderline x WHERE x.salesorderid = $1 AND x.checkedindate IS NOT NULL) THEN
+        RAISE EXCEPTION '*No assets have been checked in on this Consignment Order';
+    END IF;
+    UPDATE dbo.salesorder o SET ischeckedin = NOT coalesce($2, false), isnotcheckedin = coalesce($2, false),
+        salesorderstatusid = CASE WHEN coalesce($2, false) THEN 8 ELSE 4 END,
+        checkedintext = CASE WHEN coalesce($2, false) THEN NULL ELSE to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') END
+    WHERE o.salesorderid = $1;
+    IF NOT FOUND THEN
+        RAISE EXCEPTION '*Consignment Order % does not exist', $1;
+    END IF;
+END $$;
+
+-- A check-in photo taken later: the line gets the photo and the cage and layer the asset now goes to.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CheckInPhoto(filerefid integer DEFAULT NULL, INOUT salesorderlineid integer DEFAULT NULL,
+        stockcagestocklocationname text DEFAULT NULL, stocklayerstocklocationname text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    UPDATE dbo.salesorderline x SET filerefid = $1, ischeckinphotoreq = false, checkinphotodate = current_date,
+        stockcagestocklocationname = coalesce($3, x.stockcagestocklocationname), stocklayerstocklocationname = coalesce($4, x.stocklayerstocklocationname)
+    WHERE x.salesorderlineid = $2;
+    IF NOT FOUND THEN
+        RAISE EXCEPTION '*The consignment order line % does not exist', $2;
+    END IF;
+    UPDATE dbo.asset a SET ischeckinphotoreq = false, assetstatusid = CASE WHEN a.assetstatusid = 24 THEN 9 ELSE a.assetstatusid END
+    WHERE a.salesorderlineid = $2;
+    PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderlineid => $2);
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessAsset_UpdateAssetType(INOUT assetid integer DEFAULT NULL, newassettypeid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF $2 IS NULL THEN
+        RAISE EXCEPTION '*Please select the new Asset Type';
+    END IF;
+    UPDATE dbo.asset a SET assettypeid = $2, assetmodelid = CASE WHEN a.assettypeid = $2 THEN a.assetmodelid END WHERE a.assetid = $1;
+    IF NOT FOUND THEN
+        RAISE EXCEPTION '*Asset % does not exist', $1;
+    END IF;
+    UPDATE dbo.salesorderline x SET assettypeid = $2 WHERE x.salesorderlineid = (SELECT a.salesorderlineid FROM dbo.asset a WHERE a.assetid = $1);
+END $$;
+
+-- Storage of an asset (its line) or of every asset in a cage starts (Add) or ends (End) today; the count
+-- of assets it changed comes back.
+CREATE FUNCTION dbo.usp_ProcessAssetStorage_Add(salesorderlineid integer DEFAULT NULL, INOUT assetcount integer DEFAULT NULL,
+        stockcagestocklocationname text DEFAULT NULL, locationid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+DECLARE v_cage integer := dbo.stocklocation_stockcageid($3, $4);
+BEGIN
+    IF $1 IS NULL AND v_cage IS NULL THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' does not exist', $3;
+    END IF;
+    INSERT INTO dbo.assetstorage (salesorderlineid, assetid, startdate, stockcagestocklocationid, stockcagestocklocationname, locationid)
+    SELECT x.salesorderlineid, x.assetid, current_date, x.stockcagestocklocationid, x.stockcagestocklocationname, x.locationid
+    FROM dbo.salesorderline x
+    WHERE (x.salesorderlineid = $1 OR ($1 IS NULL AND x.stockcagestocklocationid = v_cage AND x.isinstock))
+      AND NOT coalesce(x.isinstorage, false);
+    GET DIAGNOSTICS assetcount = ROW_COUNT;
+    UPDATE dbo.salesorderline x SET isinstorage = true, isnotinstorage = false
+    WHERE x.salesorderlineid IN (SELECT s.salesorderlineid FROM dbo.assetstorage s WHERE s.enddate IS NULL);
+    UPDATE dbo.asset a SET isinstorage = true, isnotinstorage = false
+    WHERE a.assetid IN (SELECT s.assetid FROM dbo.assetstorage s WHERE s.enddate IS NULL);
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessAssetStorage_End(salesorderlineid integer DEFAULT NULL, INOUT assetcount integer DEFAULT NULL,
+        stockcagestocklocationname text DEFAULT NULL, locationid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+DECLARE v_cage integer := dbo.stocklocation_stockcageid($3, $4);
+BEGIN
+    IF $1 IS NULL AND v_cage IS NULL THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' does not exist', $3;
+    END IF;
+    UPDATE dbo.assetstorage s SET enddate = current_date, assetstoragedays = current_date - s.startdate
+    WHERE s.enddate IS NULL AND (s.salesorderlineid = $1 OR ($1 IS NULL AND s.salesorderlineid IN
+        (SELECT x.salesorderlineid FROM dbo.salesorderline x WHERE x.stockcagestocklocationid = v_cage)));
+    GET DIAGNOSTICS assetcount = ROW_COUNT;
+    UPDATE dbo.salesorderline x SET isinstorage = false, isnotinstorage = true
+    WHERE coalesce(x.isinstorage, false) AND NOT EXISTS (SELECT 1 FROM dbo.assetstorage s WHERE s.salesorderlineid = x.salesorderlineid AND s.enddate IS NULL);
+    UPDATE dbo.asset a SET isinstorage = false, isnotinstorage = true
+    WHERE coalesce(a.isinstorage, false) AND NOT EXISTS (SELECT 1 FROM dbo.assetstorage s WHERE s.assetid = a.assetid AND s.enddate IS NULL);
+END $$;
+
+-- Processing: a line's service steps are its service contract's service items, in their order; the next
+-- step is the first not processed. Saving a step records its result and who processed it when.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals(isovernight boolean DEFAULT NULL, salesorderlineid integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    INSERT INTO dbo.assetserviceitem (salesorderlineid, serviceitemid, serviceitemtypeid, servicecontractid, assetserialno, assetmodelid,
+            assettypeid, consignmentclientid, serviceitemfullname, isinstock)
+    SELECT x.salesorderlineid, i.serviceitemid, i.serviceitemtypeid, i.servicecontractid, x.assetserialno, x.assetmodelid, x.assettypeid,
+           x.consignmentclientid, i.serviceitemname, coalesce(x.isinstock, false)
+    FROM dbo.salesorderline x JOIN dbo.serviceitem i ON i.servicecontractid = x.servicecontractid AND coalesce(i.isactive, true)
+    WHERE x.salesorderlineid = $2 AND x.checkedindate IS NOT NULL
+      AND NOT EXISTS (SELECT 1 FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid AND s.serviceitemid = i.serviceitemid)
+    ORDER BY i.sortorder, i.serviceitemid;
+    UPDATE dbo.assetserviceitem s SET islast = s.assetserviceitemid = (SELECT max(t.assetserviceitemid) FROM dbo.assetserviceitem t
+        WHERE t.salesorderlineid = $2)
+    WHERE s.salesorderlineid = $2;
+    UPDATE dbo.salesorderline x SET
+        nextassetserviceitemid = (SELECT min(s.assetserviceitemid) FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid
+            AND s.processeddatetime IS NULL),
+        hasprocessingcomplete = EXISTS (SELECT 1 FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid)
+            AND NOT EXISTS (SELECT 1 FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid AND s.processeddatetime IS NULL),
+        processeddatetime = (SELECT max(s.processeddatetime) FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid),
+        processingcompletecount = (SELECT count(*)::int FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid
+            AND s.processeddatetime IS NOT NULL),
+        canbeprocessed = x.checkedindate IS NOT NULL
+    WHERE x.salesorderlineid = $2;
+    UPDATE dbo.asset a SET assetstatusid = CASE WHEN x.hasprocessingcomplete THEN 15 ELSE a.assetstatusid END,
+        lastprocesseddatetime = x.processeddatetime, lastprocesseddate = x.processeddatetime::date
+    FROM dbo.salesorderline x WHERE x.salesorderlineid = $2 AND a.assetid = x.assetid;
+END $$;
+
+CREATE FUNCTION dbo.usp_SaveAssetServiceItem(INOUT assetserviceitemid integer DEFAULT NULL, notes text DEFAULT NULL,
+        repairsuccessynanswerid integer DEFAULT NULL, softwarecode text DEFAULT NULL, posttestresulttext text DEFAULT NULL,
+        pretestresulttext text DEFAULT NULL, compositefailurecode text DEFAULT NULL, cannibalisepartsynanswerid integer DEFAULT NULL,
+        simimeino text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    UPDATE dbo.assetserviceitem s SET serviceitemnotes = $2, serviceitemshortnotes = left($2, 50), repairsuccessynanswerid = $3,
+        softwarecode = $4, posttestresulttext = $5, pretestresulttext = $6, compositefailurecode = $7,
+        processeddatetime = localtimestamp, processedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
+        assetserviceitemstatusname = CASE WHEN nullif($7, '') IS NOT NULL THEN 'Critical Fail' WHEN $3 IS NOT NULL THEN 'Pass After Repair' ELSE 'Pass' END
+    WHERE s.assetserviceitemid = $1;
+    IF NOT FOUND THEN
+        RAISE EXCEPTION '*The processing step % does not exist', $1;
+    END IF;
+    IF $9 IS NOT NULL THEN
+        UPDATE dbo.salesorderline x SET simimeino = $9 FROM dbo.assetserviceitem s
+        WHERE s.assetserviceitemid = $1 AND x.salesorderlineid = s.salesorderlineid;
+    END IF;
+END $$;
