@@ -13155,18 +13155,6 @@ RETURNS SETOF dbo."usp_getstocktake_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."stocktakeid"
 $$;
 
--- Silos/StockTake
-CREATE FUNCTION dbo."usp_savestocktake"("locationid" integer DEFAULT NULL, INOUT "stocktakeid" integer DEFAULT NULL, "stocktaketypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."stocktake" AS t ("locationid", "stocktaketypeid", "consignmentclientid") VALUES ($1, $3, $4) RETURNING t."stocktakeid" INTO "usp_savestocktake"."stocktakeid";
-    ELSE
-        UPDATE dbo."stocktake" AS t SET "locationid" = $1, "stocktaketypeid" = $3, "consignmentclientid" = $4 WHERE t."stocktakeid" = $2;
-    END IF;
-END $$;
-
 -- Silos/StockTake_Simple
 CREATE TYPE dbo."usp_getstocktake_simple_row" AS ("stocktakeid" integer, "stocktakefullname" text, "isstockcageassetwithoutresort" boolean, "isdispatchpalletassetwithresort" boolean);
 CREATE FUNCTION dbo."usp_getstocktake_simple"("stocktakeid" integer DEFAULT NULL)
@@ -13179,30 +13167,6 @@ RETURNS SETOF dbo."usp_getstocktake_simple_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."stocktakeid" = $1)
     ORDER BY t."stocktakeid"
 $$;
-
--- Silos/Stocktake_CalcTotals
-CREATE FUNCTION dbo."usp_processstocktake_calctotals"("stocktakeid" integer DEFAULT NULL, "issystem" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktake_CalcTotals', "usp_processstocktake_calctotals"."stocktakeid", '@StocktakeID=' || coalesce($1::text, 'NULL') || ', ' || '@IsSystem=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/Stocktake_Cancel
-CREATE FUNCTION dbo."usp_processstocktake_cancel"("stocktakeid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktake_Cancel', "usp_processstocktake_cancel"."stocktakeid", '@StocktakeID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/Stocktake_Complete
-CREATE FUNCTION dbo."usp_processstocktake_complete"("stocktakeid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktake_Complete', "usp_processstocktake_complete"."stocktakeid", '@StocktakeID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/Stocktake_List
 CREATE TYPE dbo."usp_getstocktake_list_row" AS ("locationid" integer, "locationname" text, "stocktakeid" integer, "stocktakeref" text, "stocktaketypeid" integer, "stocktaketypename" text, "stocktakedate" date, "consignmentclientid" integer, "consignmentclientname" text, "stocktakestatusid" integer, "stocktakestatusname" text, "trafficlightid" integer);
@@ -13470,18 +13434,6 @@ RETURNS SETOF dbo."usp_getstocktakeitem_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/StocktakeItem
-CREATE FUNCTION dbo."usp_savestocktakeitem"("stocklocationname" text DEFAULT NULL, INOUT "stocktakeitemid" integer DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL, "parenthandlingunitstocklocationname" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."stocktakeitem" AS t ("stocklocationname", "stocktakestocklocationid", "parenthandlingunitstocklocationname") VALUES ($1, $3, $4) RETURNING t."stocktakeitemid" INTO "usp_savestocktakeitem"."stocktakeitemid";
-    ELSE
-        UPDATE dbo."stocktakeitem" AS t SET "stocklocationname" = $1, "stocktakestocklocationid" = $3, "parenthandlingunitstocklocationname" = $4 WHERE t."stocktakeitemid" = $2;
-    END IF;
-END $$;
-
--- Silos/StocktakeItem
 CREATE FUNCTION dbo."usp_deletestocktakeitem"("stocktakeitemid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -13586,15 +13538,6 @@ BEGIN
     DELETE FROM dbo."stocktakestocklocation" t WHERE t."stocktakestocklocationid" = $1;
 END $$;
 
--- Silos/StocktakeStockLocation_Complete
-CREATE FUNCTION dbo."usp_processstocktakestocklocation_complete"("stocktakestocklocationid" integer DEFAULT NULL, "ynanswerid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."stocktakestocklocation" AS t SET "ynanswerid" = coalesce($2, t."ynanswerid") WHERE t."stocktakestocklocationid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktakeStockLocation_Complete', "usp_processstocktakestocklocation_complete"."stocktakestocklocationid", '@StocktakeStockLocationID=' || coalesce($1::text, 'NULL') || ', ' || '@YNAnswerID=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/StocktakeStockLocation_DispatchPallet
 CREATE FUNCTION dbo."usp_savestocktakestocklocation_dispatchpallet"("stocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, INOUT "stocktakestocklocationid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -13656,14 +13599,6 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_simplelist_row" LANGUAGE sql ST
       AND ($2 IS NULL OR t."stocktakeid" = $2)
     ORDER BY t."stocktakestocklocationid"
 $$;
-
--- Silos/StocktakeStockLocation_StockCage
-CREATE FUNCTION dbo."usp_savestocktakestocklocation_stockcage"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."stocktakestocklocation" DEFAULT VALUES;
-END $$;
 
 -- Silos/StocktakeStockLocation_StockCageList
 CREATE TYPE dbo."usp_getstocktakestocklocation_stockcagelist_row" AS ("completedbyuserinitials" text, "completeddatetime" timestamp, "expectedcount" integer, "isnotcomplete" boolean, "missingcount" integer, "originalcount" integer, "pendingcount" integer, "stocklocationname" text, "stocktakeid" integer, "stocktakestatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "unexpectedcount" integer, "tempstockcagestocklocationid" integer, "tempstockcagestocklocationname" text, "locationname" text, "parentstocklocationfullname" text, "foundinassetauditcount" integer, "stocklocationid" integer);

@@ -1,0 +1,216 @@
+-- Stocktakes (issue 18, Silos/StockTake, Stocktake_*, StocktakeStockLocation_*, StocktakeAsset, StocktakeItem):
+-- a stocktake is opened for a warehouse; stock cages are put on it (their assets in stock are Pending); each
+-- asset scanned in a cage is Expected (it stood there) or Unexpected; completing a cage makes the assets
+-- still pending Missing; the stocktake completes when all its cages are complete. Stocktake status 1 Open,
+-- 2 Complete, 3 Cancelled; item status 1 Expected, 2 Unexpected, 3 Missing, 6 Pending. Messages starting
+-- with '*' are shown to the user. 210_functions_silos.sql leaves these procedures to this file.
+
+CREATE FUNCTION dbo.usp_SaveStockTake(locationid integer DEFAULT NULL, INOUT stocktakeid integer DEFAULT NULL,
+        stocktaketypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF coalesce($2, 0) = 0 THEN
+        INSERT INTO dbo.stocktake AS t (stocktakestatusid, stocktakedate, isnotcancelled) VALUES (1, current_date, true)
+        RETURNING t.stocktakeid INTO usp_SaveStockTake.stocktakeid;
+    END IF;
+    UPDATE dbo.stocktake t SET locationid = $1, stocktaketypeid = $3, consignmentclientid = $4, stocktakeref = 'ST' || t.stocktakeid,
+        stocktakefullref = 'ST' || t.stocktakeid, stocktakefullname = 'ST' || t.stocktakeid || ' ' || to_char(t.stocktakedate, 'DD/MM/YYYY')
+    WHERE t.stocktakeid = usp_SaveStockTake.stocktakeid;
+END $$;
+
+-- The open stocktake of a stock location row, else the message.
+CREATE FUNCTION dbo.stocktake_open(stocktakeid integer) RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    IF NOT EXISTS (SELECT 1 FROM dbo.stocktake t WHERE t.stocktakeid = $1 AND t.stocktakestatusid = 1) THEN
+        RAISE EXCEPTION '*Stocktake % is not open', $1;
+    END IF;
+END $$;
+
+-- Puts a stock cage on a stocktake; the assets standing in it are expected there (Pending).
+CREATE FUNCTION dbo.usp_SaveStocktakeStockLocation_StockCage(stocktakeid integer DEFAULT NULL, INOUT stocktakestocklocationid integer DEFAULT NULL,
+        stocklocationname text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+DECLARE v_cage integer := dbo.stocklocation_stockcageid($3);
+BEGIN
+    PERFORM dbo.stocktake_open($1);
+    IF v_cage IS NULL THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' does not exist', $3;
+    END IF;
+    IF EXISTS (SELECT 1 FROM dbo.stocktakestocklocation s WHERE s.stocktakeid = $1 AND s.stocklocationid = v_cage) THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' is already on this Stocktake', $3;
+    END IF;
+    INSERT INTO dbo.stocktakestocklocation AS s (stocktakeid, stocklocationid, stockcagestocklocationid, stocklocationname, locationid,
+            layercount, isinternal, stocktaketypeid, isnotcomplete, isnotcompleteorcancelled, parentstocklocationfullname)
+    SELECT $1, c.stocklocationid, c.stocklocationid, c.stocklocationname, c.locationid, c.layercount, c.isinternal,
+           (SELECT t.stocktaketypeid FROM dbo.stocktake t WHERE t.stocktakeid = $1), true, true, c.parentstocklocationname
+    FROM dbo.stocklocation c WHERE c.stocklocationid = v_cage
+    RETURNING s.stocktakestocklocationid INTO usp_SaveStocktakeStockLocation_StockCage.stocktakestocklocationid;
+    INSERT INTO dbo.stocktakeasset (stocktakeid, stocktakestocklocationid, assetid, assetserialno, assetmodelid, assettypeid,
+            expectedstocklocationid, expectedstocklayerstocklocationfullname, stocktakeitemstatusid, consignmentclientid)
+    SELECT $1, usp_SaveStocktakeStockLocation_StockCage.stocktakestocklocationid, a.assetid, a.assetserialno, a.assetmodelid,
+           a.assettypeid, a.stocklayerstocklocationid, a.instockstocklocationname, 6, a.consignmentclientid
+    FROM dbo.asset a WHERE a.stockcagestocklocationid = v_cage AND a.isinstock;
+    PERFORM dbo.usp_ProcessStocktake_CalcTotals($1);
+END $$;
+
+-- An asset scanned in a cage of the stocktake: Expected if it was pending there, else Unexpected (and, with
+-- a re-sort cage and layer, it is put there).
+CREATE FUNCTION dbo.usp_SaveStocktakeAsset(assetid integer DEFAULT NULL, assetmodelid integer DEFAULT NULL, assetserialno text DEFAULT NULL,
+        badgeclientid integer DEFAULT NULL, labelclientid integer DEFAULT NULL, manufacturerid integer DEFAULT NULL,
+        manufacturerserialno text DEFAULT NULL, manufactureyear integer DEFAULT NULL, moduleserialno text DEFAULT NULL,
+        INOUT stocktakeassetid integer DEFAULT NULL, stocktakestocklocationid integer DEFAULT NULL, filerefid integer DEFAULT NULL,
+        resortparentstocklocationname text DEFAULT NULL, resortstocklayerstocklocationname text DEFAULT NULL, webuid integer DEFAULT NULL,
+        screenconveyormodeid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+DECLARE l dbo.stocktakestocklocation; v_asset integer := $1; v_id integer;
+BEGIN
+    SELECT * INTO l FROM dbo.stocktakestocklocation s WHERE s.stocktakestocklocationid = $11;
+    PERFORM dbo.stocktake_open(l.stocktakeid);
+    IF l.iscomplete THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' of this Stocktake is complete', l.stocklocationname;
+    END IF;
+    IF v_asset IS NULL THEN
+        SELECT a.assetid INTO v_asset FROM dbo.asset a WHERE upper(a.assetserialno) = upper(btrim($3)) ORDER BY a.assetid DESC LIMIT 1;
+    END IF;
+    IF v_asset IS NULL THEN
+        RAISE EXCEPTION '*Asset ''%'' does not exist', $3;
+    END IF;
+    SELECT s.stocktakeassetid INTO v_id FROM dbo.stocktakeasset s WHERE s.stocktakestocklocationid = $11 AND s.assetid = v_asset;
+    IF v_id IS NOT NULL AND coalesce($10, 0) = 0
+       AND (SELECT s.stocktakeitemstatusid FROM dbo.stocktakeasset s WHERE s.stocktakeassetid = v_id) <> 6 THEN
+        RAISE EXCEPTION '*Asset ''%'' has been scanned already', $3;
+    END IF;
+    IF v_id IS NULL THEN
+        INSERT INTO dbo.stocktakeasset AS s (stocktakeid, stocktakestocklocationid, assetid, stocktakeitemstatusid)
+        VALUES (l.stocktakeid, $11, v_asset, 2) RETURNING s.stocktakeassetid INTO v_id;
+    ELSE
+        UPDATE dbo.stocktakeasset s SET stocktakeitemstatusid = 1 WHERE s.stocktakeassetid = v_id AND s.stocktakeitemstatusid = 6;
+    END IF;
+    UPDATE dbo.stocktakeasset s SET assetserialno = a.assetserialno, assetmodelid = coalesce($2, a.assetmodelid), assettypeid = a.assettypeid,
+        badgeclientid = $4, labelclientid = $5, manufacturerid = $6, manufacturerserialno = $7, manufactureyear = $8, moduleserialno = $9,
+        filerefid = $12, stocklocationid = l.stocklocationid, addeddatetime = localtimestamp,
+        consignmentclientid = a.consignmentclientid, assetstatusid = a.assetstatusid, webuid = $15,
+        resortstocklayerstocklocationfullname = CASE WHEN nullif($13, '') IS NOT NULL THEN $13 || ' - L' || $14 END,
+        hasresort = nullif($13, '') IS NOT NULL, hasnoresort = nullif($13, '') IS NULL
+    FROM dbo.asset a WHERE a.assetid = v_asset AND s.stocktakeassetid = v_id;
+    IF nullif($13, '') IS NOT NULL THEN
+        UPDATE dbo.salesorderline x SET stockcagestocklocationname = $13, stocklayerstocklocationname = $14
+        WHERE x.salesorderlineid = (SELECT a.salesorderlineid FROM dbo.asset a WHERE a.assetid = v_asset);
+        PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(assetid => v_asset);
+    END IF;
+    stocktakeassetid := v_id;
+    PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
+END $$;
+
+-- A stock item (cage, handling unit, pallet) scanned in a warehouse place of the stocktake: Expected if it
+-- stands there, else Unexpected.
+CREATE FUNCTION dbo.usp_SaveStocktakeItem(stocklocationname text DEFAULT NULL, INOUT stocktakeitemid integer DEFAULT NULL,
+        stocktakestocklocationid integer DEFAULT NULL, parenthandlingunitstocklocationname text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+DECLARE l dbo.stocktakestocklocation; s dbo.stocklocation;
+BEGIN
+    SELECT * INTO l FROM dbo.stocktakestocklocation x WHERE x.stocktakestocklocationid = $3;
+    PERFORM dbo.stocktake_open(l.stocktakeid);
+    SELECT * INTO s FROM dbo.stocklocation x WHERE upper(x.stocklocationname) = upper(btrim($1)) AND x.stocklocationtypeid IN (2, 3, 7, 8);
+    IF s.stocklocationid IS NULL THEN
+        RAISE EXCEPTION '*Stock item ''%'' does not exist', $1;
+    END IF;
+    IF coalesce($2, 0) = 0 THEN
+        IF EXISTS (SELECT 1 FROM dbo.stocktakeitem i WHERE i.stocktakestocklocationid = $3 AND upper(i.stocklocationname) = upper(s.stocklocationname)) THEN
+            RAISE EXCEPTION '*''%'' has been scanned already', s.stocklocationname;
+        END IF;
+        INSERT INTO dbo.stocktakeitem AS i (stocktakestocklocationid, stocktakeid) VALUES ($3, l.stocktakeid)
+        RETURNING i.stocktakeitemid INTO usp_SaveStocktakeItem.stocktakeitemid;
+    END IF;
+    UPDATE dbo.stocktakeitem i SET stocklocationname = s.stocklocationname, parenthandlingunitstocklocationname = $4,
+        stocktakeitemstatusid = CASE WHEN s.parentstocklocationid = l.stocklocationid THEN 1 ELSE 2 END,
+        stocklocationtypename = (SELECT t.stocklocationtypename FROM dbo.stocklocationtype t WHERE t.stocklocationtypeid = s.stocklocationtypeid),
+        isstockcage = s.stocklocationtypeid = 3, ishandlingunit = s.stocklocationtypeid = 7, isdispatchpallet = s.stocklocationtypeid = 8,
+        isnotdeliverypallet = s.stocklocationtypeid <> 2, stockcagestocklocationid = CASE WHEN s.stocklocationtypeid = 3 THEN s.stocklocationid END,
+        handlingunitstocklocationid = CASE WHEN s.stocklocationtypeid = 7 THEN s.stocklocationid END,
+        addeddatetime = localtimestamp, canbedeleted = true
+    WHERE i.stocktakeitemid = usp_SaveStocktakeItem.stocktakeitemid;
+    PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
+END $$;
+
+-- Completes a cage (or place) of the stocktake: what is still pending is Missing.
+CREATE FUNCTION dbo.usp_ProcessStocktakeStockLocation_Complete(stocktakestocklocationid integer DEFAULT NULL, ynanswerid integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE l dbo.stocktakestocklocation;
+BEGIN
+    SELECT * INTO l FROM dbo.stocktakestocklocation x WHERE x.stocktakestocklocationid = $1;
+    PERFORM dbo.stocktake_open(l.stocktakeid);
+    IF l.iscomplete THEN
+        RAISE EXCEPTION '*''%'' is complete already', l.stocklocationname;
+    END IF;
+    UPDATE dbo.stocktakeasset s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
+    UPDATE dbo.stocktakeitem s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
+    UPDATE dbo.stocktakestocklocation x SET iscomplete = true, isnotcomplete = false, isnotcompleteorcancelled = false, ynanswerid = $2,
+        completeddatetime = localtimestamp
+    WHERE x.stocktakestocklocationid = $1;
+    PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
+END $$;
+
+-- A stocktake's counts, from its assets and items.
+CREATE FUNCTION dbo.usp_ProcessStocktake_CalcTotals(stocktakeid integer DEFAULT NULL, issystem boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    UPDATE dbo.stocktakestocklocation x SET
+        expectedcount = c.expected, unexpectedcount = c.unexpected, missingcount = c.missing, pendingcount = c.pending,
+        originalcount = c.expected + c.missing + c.pending, haspending = c.pending > 0,
+        stocktakestatusname = CASE WHEN x.iscomplete THEN 'Complete' ELSE 'Open' END
+    FROM (SELECT l.stocktakestocklocationid AS id,
+                 count(*) FILTER (WHERE s.stocktakeitemstatusid = 1)::int AS expected,
+                 count(*) FILTER (WHERE s.stocktakeitemstatusid = 2)::int AS unexpected,
+                 count(*) FILTER (WHERE s.stocktakeitemstatusid = 3)::int AS missing,
+                 count(*) FILTER (WHERE s.stocktakeitemstatusid = 6)::int AS pending
+          FROM dbo.stocktakestocklocation l
+          LEFT JOIN (SELECT a.stocktakestocklocationid, a.stocktakeitemstatusid FROM dbo.stocktakeasset a
+                     UNION ALL SELECT i.stocktakestocklocationid, i.stocktakeitemstatusid FROM dbo.stocktakeitem i) s
+                 ON s.stocktakestocklocationid = l.stocktakestocklocationid
+          WHERE l.stocktakeid = $1 GROUP BY l.stocktakestocklocationid) c
+    WHERE x.stocktakestocklocationid = c.id;
+    UPDATE dbo.stocktake t SET
+        totalstocktakeassetcount = (SELECT count(*)::int FROM dbo.stocktakeasset a WHERE a.stocktakeid = t.stocktakeid),
+        totalstocktakeitemcount = (SELECT count(*)::int FROM dbo.stocktakeitem i WHERE i.stocktakeid = t.stocktakeid),
+        allunexpectedcount = (SELECT coalesce(sum(l.unexpectedcount), 0)::int FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        missingtext = (SELECT coalesce(sum(l.missingcount), 0) || ' of ' || coalesce(sum(l.originalcount), 0) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        pendingtext = (SELECT coalesce(sum(l.pendingcount), 0) || ' of ' || coalesce(sum(l.originalcount), 0) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        allexpectedtext = (SELECT coalesce(sum(l.expectedcount), 0) || ' of ' || coalesce(sum(l.originalcount), 0) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        missingpercent = (SELECT round(100.0 * sum(l.missingcount) / nullif(sum(l.originalcount), 0), 1) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        pendingpercent = (SELECT round(100.0 * sum(l.pendingcount) / nullif(sum(l.originalcount), 0), 1) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        allexpectedpercent = (SELECT round(100.0 * sum(l.expectedcount) / nullif(sum(l.originalcount), 0), 1) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid)
+    WHERE t.stocktakeid = $1;
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessStocktake_Complete(stocktakeid integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.stocktake_open($1);
+    IF NOT EXISTS (SELECT 1 FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = $1) THEN
+        RAISE EXCEPTION '*The Stocktake has no stock locations to complete';
+    END IF;
+    IF EXISTS (SELECT 1 FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = $1 AND NOT l.iscomplete) THEN
+        RAISE EXCEPTION '*Every stock location of the Stocktake must be complete first';
+    END IF;
+    UPDATE dbo.stocktake t SET stocktakestatusid = 2, iscomplete = true WHERE t.stocktakeid = $1;
+    -- the last stocktake of each cage
+    UPDATE dbo.stocklocation s SET laststocktakedate = current_date, lastnonassetauditstocktakedate = current_date
+    WHERE s.stocklocationid IN (SELECT l.stocklocationid FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = $1);
+    PERFORM dbo.usp_ProcessStocktake_CalcTotals($1);
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessStocktake_Cancel(stocktakeid integer DEFAULT NULL, undo boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    IF coalesce($2, false) THEN
+        IF NOT EXISTS (SELECT 1 FROM dbo.stocktake t WHERE t.stocktakeid = $1 AND t.stocktakestatusid = 3) THEN
+            RAISE EXCEPTION '*Stocktake % is not cancelled', $1;
+        END IF;
+    ELSE
+        PERFORM dbo.stocktake_open($1);
+    END IF;
+    UPDATE dbo.stocktake t SET stocktakestatusid = CASE WHEN coalesce($2, false) THEN 1 ELSE 3 END,
+        iscancelled = NOT coalesce($2, false), isnotcancelled = coalesce($2, false)
+    WHERE t.stocktakeid = $1;
+END $$;
