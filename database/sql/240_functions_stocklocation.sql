@@ -315,3 +315,308 @@ RETURNS SETOF dbo.usp_getstocklocation_stocklayersimplelist_row LANGUAGE sql STA
     WHERE s.stocklocationtypeid = 4 AND ($2 IS NULL OR s.parentstocklocationid = $2) AND (NOT coalesce($1, false) OR coalesce(s.isactive, true))
     ORDER BY s.parentstocklocationid, s.stocklocationno
 $$;
+
+-- The layers of a cage, and the assets standing in a cage or layer, under their own names.
+CREATE TYPE dbo."usp_getstocklocation_stocklayerlist_row" AS ("assetcount" integer, "isactive" boolean, "isstocklayercomplete" boolean, "stocklayercompletedtext" text, "stocklocationid" integer, "stocklocationname" text, "isnotstocklayercomplete" boolean, "stockcagestocklocationid" integer, "stocklocationstatusname" text, "trafficlightid" integer, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "stocklocationno" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_stocklayerlist"("isactive" boolean DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stocklayerlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcount",
+           t."isactive",
+           t."isstocklayercomplete",
+           t."stocklayercompletedtext",
+           t."stocklocationid",
+           t."stocklocationname",
+           t."isnotstocklayercomplete",
+           t."stockcagestocklocationid",
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."trafficlightid",
+           (SELECT c."stocklocationname" FROM dbo."stocklocation" c WHERE c."stocklocationid" = t."stockcagestocklocationid"),
+           t."stocklocationname",
+           t."stocklocationno"
+    FROM dbo."stocklocation" t
+    WHERE t."stocklocationtypeid" = 4 AND (NOT coalesce($1, false) OR t."isactive")
+      AND ($2 IS NULL OR t."stockcagestocklocationid" = $2)
+    ORDER BY t."stocklocationno"
+$$;
+
+CREATE TYPE dbo."usp_getasset_stockcagelist_row" AS ("assetmatchtypename" text, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "criticalfailserviceitemshortnotes" text, "manufacturername" text, "salesorderno" integer, "servicecontractname" text, "stocklayerstocklocationid" integer, "stocklayerstocklocationname" text, "assetid" integer, "stockcagestocklocationid" integer, "consignmentclientname" text, "trafficlightid" integer, "dispatchorderno" integer, "modelgroupname" text, "criticalfailurecategoryname" text, "compositeownerclientname" text);
+CREATE FUNCTION dbo."usp_getasset_stockcagelist"("stocklayerstocklocationid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_stockcagelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmatchtypename",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."criticalfailserviceitemshortnotes",
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."stocklayerstocklocationid",
+           (SELECT x."stocklocationname" FROM dbo."stocklocation" x WHERE x."stocklocationid" = t."stocklayerstocklocationid"),
+           t."assetid",
+           t."stockcagestocklocationid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."trafficlightid",
+           t."dispatchorderno",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
+    FROM dbo."asset" t
+    WHERE t."isinstock" AND ($1 IS NULL OR t."stocklayerstocklocationid" = $1) AND ($2 IS NULL OR t."stockcagestocklocationid" = $2)
+    ORDER BY t."assetid"
+$$;
+
+-- Lists of cages, handling units and delivery pallets, under their own names and types.
+-- (was generated) Silos/StockLocation_DeliveryPalletList
+CREATE TYPE dbo."usp_getstocklocation_deliverypalletlist_row" AS ("parentstocklocationname" text, "salesorderid" integer, "salesorderlinecount" integer, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "isactive" boolean, "isnotactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "stocklocationstatusid" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlist"("salesorderid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, "stocklocationstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."parentstocklocationname",
+           t."salesorderid",
+           t."salesorderlinecount",
+           t."stocklocationid",
+           t."stocklocationname",
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."trafficlightid",
+           t."isactive",
+           t."isnotactive",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."parentstocklocationid",
+           t."stocklocationstatusid"
+    FROM dbo."stocklocation" t
+    WHERE t."stocklocationtypeid" = 2
+      AND ($1 IS NULL OR t."salesorderid" = $1)
+      AND ($2 IS NULL OR t."locationid" = $2)
+      AND ($3 IS NULL OR t."parentstocklocationid" = $3)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- (was generated) Silos/StockLocation_HandlingUnit
+CREATE TYPE dbo."usp_getstocklocation_handlingunit_row" AS ("handlingunitstocklocationid" integer, "isactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "parentstocklocationname" text, "stocklocationid" integer, "stocklocationname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "stockcagecount" integer, "stockcagemovementcount" integer, "handlingunitmovementcount" integer, "assetcount" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_handlingunit"("stocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_handlingunit_row" LANGUAGE sql STABLE AS $$
+    SELECT t."handlingunitstocklocationid",
+           t."isactive",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."parentstocklocationid",
+           t."parentstocklocationname",
+           t."stocklocationid",
+           t."stocklocationname",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isinternal",
+           t."stockcagecount",
+           t."stockcagemovementcount",
+           t."handlingunitmovementcount",
+           t."assetcount"
+    FROM dbo."stocklocation" t
+    WHERE t."stocklocationtypeid" = 7
+      AND ($1 IS NULL OR t."stocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- (was generated) Silos/StockLocation_HandlingUnitList
+CREATE TYPE dbo."usp_getstocklocation_handlingunitlist_row" AS ("addedtext" text, "isactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "parentstocklocationname" text, "stocklocationid" integer, "stocklocationname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "stockcagecount" integer, "assetcount" integer, "islastadded" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_handlingunitlist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "islastadded" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_handlingunitlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."isactive",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."parentstocklocationid",
+           t."parentstocklocationname",
+           t."stocklocationid",
+           t."stocklocationname",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isinternal",
+           t."stockcagecount",
+           t."assetcount",
+           t."islastadded"
+    FROM dbo."stocklocation" t
+    WHERE t."stocklocationtypeid" = 7 AND ($4 IS NULL OR upper(t."stocklocationname") = upper(btrim($4)))
+      AND (NOT coalesce($1, false) OR t."isactive")
+      AND ($2 IS NULL OR t."locationid" = $2)
+      AND ($3 IS NULL OR t."parentstocklocationid" = $3)
+      AND ($5 IS NULL OR t."consignmentclientid" = $5)
+      AND (NOT coalesce($6, false) OR t."isinternal")
+    ORDER BY t."stocklocationid"
+$$;
+
+-- (was generated) Silos/StockLocation_StockCage
+CREATE TYPE dbo."usp_getstocklocation_stockcage_row" AS ("layercount" integer, "locationid" integer, "locationname" text, "stockcageassettypename" text, "stockcageservicecontractid" integer, "stockcageservicecontractname" text, "stocklocationid" integer, "assetcount" integer, "stockcageassetmodelname" text, "stockcageassetstatusname" text, "stocklocationname" text, "isactive" boolean, "stockcagestocklocationid" integer, "stockcageassetstatustrafficlightid" integer, "isstockcageforeignasset" boolean, "assetmovementcount" integer, "stockcagemovementcount" integer, "stockcagefailurecategoryname" text, "stockcagemodelgroupname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "handlingunitstocklocationname" text, "stocklocationstocklocationname" text, "stockcageassetmodelid" integer, "stockcageassetstatusid" integer, "stockcagefailurecategoryid" integer, "stockcagemodelgroupid" integer, "isallcriticalfailwithwarranty" boolean, "stocklocationstatusname" text, "trafficlightid" integer, "isclosed" boolean, "isempty" boolean, "iscomplete" boolean, "ischeckedinservicecontractreq" boolean, "isnotclosed" boolean, "assettypeid" integer, "dispatchorderid" integer, "closedtext" text, "completedtext" text, "addedtext" text, "isstockcagerepatriation" boolean, "stockcageownerclientid" integer, "stockcageownerclientname" text, "stockcagereturnreasonid" integer, "stockcagereturnreasonname" text, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcage"("stocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stockcage_row" LANGUAGE sql STABLE AS $$
+    SELECT t."layercount",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."stockcageassettypename",
+           t."stockcageservicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
+           t."stocklocationid",
+           t."assetcount",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
+           t."stocklocationname",
+           t."isactive",
+           t."stockcagestocklocationid",
+           t."stockcageassetstatustrafficlightid",
+           t."isstockcageforeignasset",
+           t."assetmovementcount",
+           t."stockcagemovementcount",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isinternal",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."stockcageassetmodelid",
+           t."stockcageassetstatusid",
+           t."stockcagefailurecategoryid",
+           t."stockcagemodelgroupid",
+           t."isallcriticalfailwithwarranty",
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."trafficlightid",
+           t."isclosed",
+           t."isempty",
+           t."iscomplete",
+           t."ischeckedinservicecontractreq",
+           t."isnotclosed",
+           t."assettypeid",
+           t."dispatchorderid",
+           t."closedtext",
+           t."completedtext",
+           t."addedtext",
+           t."isstockcagerepatriation",
+           t."stockcageownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
+           t."stockcagereturnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."stockcagereturnreasonid"),
+           t."isgasregulator"
+    FROM dbo."stocklocation" t
+    WHERE t."stocklocationtypeid" = 3
+      AND ($1 IS NULL OR t."stocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- (was generated) Silos/StockLocation_StockCageByHandlingUnitList
+CREATE TYPE dbo."usp_getstocklocation_stockcagebyhandlingunitlist_row" AS ("addedtext" text, "assetcount" integer, "consignmentclientname" text, "isactive" boolean, "isinternal" boolean, "isstockcageforeignasset" boolean, "layercount" integer, "stockcageassetmodelname" text, "stockcageassetstatusname" text, "stockcageassettypename" text, "stockcagefailurecategoryname" text, "stockcagemodelgroupname" text, "stockcageservicecontractname" text, "stocklocationid" integer, "stocklocationname" text, "handlingunitstocklocationid" integer, "trafficlightid" integer, "stocklocationstatusname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagebyhandlingunitlist"("handlingunitstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stockcagebyhandlingunitlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."assetcount",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."isactive",
+           t."isinternal",
+           t."isstockcageforeignasset",
+           t."layercount",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
+           t."stockcageassettypename",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
+           t."stocklocationid",
+           t."stocklocationname",
+           t."handlingunitstocklocationid",
+           t."trafficlightid",
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid")
+    FROM dbo."stocklocation" t
+    WHERE t."stocklocationtypeid" = 3
+      AND ($1 IS NULL OR t."handlingunitstocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- (was generated) Silos/StockLocation_StockCageList
+CREATE TYPE dbo."usp_getstocklocation_stockcagelist_row" AS ("isactive" boolean, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "assetcount" integer, "layercount" integer, "stockcageassetmodelid" integer, "stockcageassetmodelname" text, "stockcageassetstatusid" integer, "stockcageassetstatusname" text, "stockcageassettypename" text, "stockcageservicecontractid" integer, "stockcageservicecontractname" text, "locationname" text, "addedtext" text, "stockcagefailurecategoryid" integer, "stockcagefailurecategoryname" text, "stockcagemodelgroupid" integer, "stockcagemodelgroupname" text, "consignmentclientid" integer, "consignmentclientname" text, "handlingunitstocklocationname" text, "stocklocationstocklocationname" text, "stocklocationstocklocationid" integer, "stocklocationstatusname" text, "trafficlightid" integer, "filterstocklocationstatusid" integer, "assettypeid" integer, "dayssincelastassetauditstocktake" text, "dayssincelastnonassetauditstocktake" text, "lastassetauditstocktakedate" date, "lastnonassetauditstocktakedate" date, "stockcageownerclientid" integer, "stockcageownerclientname" text, "stockcagereturnreasonid" integer, "stockcagereturnreasonname" text, "workflowtypename" text, "isinternal" boolean, "isstockcageforeignasset" boolean, "isstockcagerepatriation" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagelist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, "addeddate" date DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "filterstocklocationstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "lastassetauditstocktakedatefrom" date DEFAULT NULL, "lastassetauditstocktakedateto" date DEFAULT NULL, "lastnonassetauditstocktakedatefrom" date DEFAULT NULL, "lastnonassetauditstocktakedateto" date DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isactive",
+           t."locationid",
+           t."stocklocationid",
+           t."stocklocationname",
+           t."assetcount",
+           t."layercount",
+           t."stockcageassetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
+           t."stockcageassetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
+           t."stockcageassettypename",
+           t."stockcageservicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."addedtext",
+           t."stockcagefailurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
+           t."stockcagemodelgroupid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           t."stocklocationstocklocationid",
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."trafficlightid",
+           t."filterstocklocationstatusid",
+           t."assettypeid",
+           t."dayssincelastassetauditstocktake",
+           t."dayssincelastnonassetauditstocktake",
+           t."lastassetauditstocktakedate",
+           t."lastnonassetauditstocktakedate",
+           t."stockcageownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
+           t."stockcagereturnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."stockcagereturnreasonid"),
+           t."workflowtypename",
+           t."isinternal",
+           t."isstockcageforeignasset",
+           t."isstockcagerepatriation"
+    FROM dbo."stocklocation" t
+    WHERE t."stocklocationtypeid" = 3 AND ($3 IS NULL OR upper(t."stocklocationname") = upper(btrim($3)))
+      AND (NOT coalesce($1, false) OR t."isactive")
+      AND ($2 IS NULL OR t."locationid" = $2)
+      AND ($4 IS NULL OR t."stockcageassetmodelid" = $4)
+      AND ($5 IS NULL OR t."stockcageassetstatusid" = $5)
+      AND ($6 IS NULL OR t."stockcageservicecontractid" = $6)
+      AND ($8 IS NULL OR t."stockcagefailurecategoryid" = $8)
+      AND ($9 IS NULL OR t."stockcagemodelgroupid" = $9)
+      AND ($10 IS NULL OR t."consignmentclientid" = $10)
+      AND ($14 IS NULL OR t."assettypeid" = $14)
+      AND ($19 IS NULL OR t."stockcageownerclientid" = $19)
+      AND ($20 IS NULL OR t."stockcagereturnreasonid" = $20)
+      AND (NOT coalesce($21, false) OR t."isinternal")
+      AND (NOT coalesce($22, false) OR t."isstockcageforeignasset")
+      AND (NOT coalesce($23, false) OR t."isstockcagerepatriation")
+    ORDER BY t."stocklocationid"
+$$;
+
+-- (was generated) Silos/StockLocation_StockCageSimpleList
+CREATE TYPE dbo."usp_getstocklocation_stockcagesimplelist_row" AS ("handlingunitstocklocationid" integer, "stocklocationid" integer, "stocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagesimplelist"()
+RETURNS SETOF dbo."usp_getstocklocation_stockcagesimplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."handlingunitstocklocationid",
+           t."stocklocationid",
+           t."stocklocationname"
+    FROM dbo."stocklocation" t
+    WHERE t."stocklocationtypeid" = 3
+    ORDER BY t."stocklocationid"
+$$;
+
+-- (was generated) Silos/StockLocation_StockTakeSearch
+CREATE TYPE dbo."usp_getstocklocation_stocktakesearch_row" AS ("parenthandlingunitstocklocationname" text, "stocklocationname" text, "stocktakeitemstatusid" integer, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "ishandlingunit" boolean, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getstocklocation_stocktakesearch"("parenthandlingunitstocklocationname" text DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stocktakesearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."parenthandlingunitstocklocationname",
+           t."stocklocationname",
+           t."stocktakeitemstatusid",
+           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
+           t."stocktakestocklocationid",
+           t."ishandlingunit",
+           t."trafficlightid"
+    FROM dbo."stocklocation" t
+    WHERE ($2 IS NULL OR upper(t."stocklocationname") = upper(btrim($2)))
+    ORDER BY t."stocklocationid"
+$$;
