@@ -625,33 +625,6 @@ RETURNS SETOF dbo."usp_getasset_simplesearch_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."assetid"
 $$;
 
--- Silos/Asset_StockCageList
-CREATE TYPE dbo."usp_getasset_stockcagelist_row" AS ("assetmatchtypename" text, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "criticalfailserviceitemshortnotes" text, "manufacturername" text, "salesorderno" integer, "servicecontractname" text, "stocklayerstocklocationid" integer, "stocklayerstocklocationname" text, "assetid" integer, "stockcagestocklocationid" integer, "consignmentclientname" text, "trafficlightid" integer, "dispatchorderno" integer, "modelgroupname" text, "criticalfailurecategoryname" text, "compositeownerclientname" text);
-CREATE FUNCTION dbo."usp_getasset_stockcagelist"("stocklayerstocklocationid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getasset_stockcagelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmatchtypename",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."criticalfailserviceitemshortnotes",
-           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
-           t."salesorderno",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."stocklayerstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklayerstocklocationid"),
-           t."assetid",
-           t."stockcagestocklocationid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."trafficlightid",
-           t."dispatchorderno",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
-    FROM dbo."asset" t
-    ORDER BY t."assetid"
-$$;
-
 -- Silos/Asset_StockTakeSearch
 CREATE TYPE dbo."usp_getasset_stocktakesearch_row" AS ("assetid" integer, "assetmodelid" integer, "assetstatusname" text, "assettypeid" integer, "badgeclientid" integer, "consignmentclientname" text, "hascheckinphoto" boolean, "hasmoduleserialno" boolean, "isassetmodelreq" boolean, "isbadgeclientreq" boolean, "iscompositemoduleserialnoreq" boolean, "islabelclientreq" boolean, "ismanufacturerserialnoreq" boolean, "ismoduleserialnoreq" boolean, "labelclientid" integer, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "servicecontractname" text, "stocklocationfullname" text, "stocktakeitemstatusid" integer, "stocktakestocklocationid" integer, "assetstatusid" integer, "criticalfailurecategoryname" text, "servicecontractid" integer, "parentstocklocationfullname" text, "assettypename" text, "isallfoundinassetaudit" boolean, "modelgroupname" text, "consignmentclientid" integer, "isforeignasset" boolean, "compositeownerclientname" text, "locationid" integer, "workflowtypename" text, "workflowtypetrafficlightid" integer, "dispatchorderavailabletoprocessbyuid" integer, "dispatchorderid" integer, "dispatchorderno" integer, "isallinvalidasset" boolean, "isdispatchlayer" boolean, "isinternalstockcagereq" boolean, "isgasregulator" boolean);
 CREATE FUNCTION dbo."usp_getasset_stocktakesearch"("stocktakestocklocationid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL)
@@ -720,14 +693,6 @@ RETURNS SETOF dbo."usp_getasset_stocktakesimplesearch_row" LANGUAGE sql STABLE A
     WHERE ($2 IS NULL OR t."assetid" = $2)
     ORDER BY t."assetid"
 $$;
-
--- Silos/Asset_UpdateAssetType
-CREATE FUNCTION dbo."usp_processasset_updateassettype"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_UpdateAssetType', NULL, NULL);
-END $$;
 
 -- Silos/Asset_Web
 CREATE TYPE dbo."usp_getasset_web_row" AS ("assetfullname" text, "assetid" integer, "assetmatchtypename" text, "assetmatchtypetrafficlightid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "servicecontractname" text, "ownerclientname" text, "salesorderno" integer, "webuid" integer, "issalesorderlinevisible" boolean, "dispatchorderno" integer, "trafficlightid" integer);
@@ -1380,14 +1345,6 @@ RETURNS SETOF dbo."usp_getassetserviceitem_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."assetserviceitemid"
 $$;
 
--- Silos/AssetServiceItem
-CREATE FUNCTION dbo."usp_saveassetserviceitem"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."assetserviceitem" DEFAULT VALUES;
-END $$;
-
 -- Silos/AssetServiceItem_CodeAndFailureExport
 CREATE TYPE dbo."usp_getassetserviceitem_codeandfailureexport_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetserviceitemstatusname" text, "assetstatusname" text, "assettypeid" integer, "failurecategoryid" integer, "failurecategoryname" text, "filterassetserviceitemstatusid" integer, "isinstock" boolean, "islast" boolean, "posttestresulttext" text, "pretestresulttext" text, "processeddatetime" timestamp, "repairsuccessynanswerid" integer, "repairsuccessynanswername" text, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemfullname" text, "serviceitemnotes" text, "serviceitemtypeid" integer, "softwarecode" text, "assettypename" text, "consignmentclientname" text, "consignmentclientid" integer);
 CREATE FUNCTION dbo."usp_getassetserviceitem_codeandfailureexport"("processedfromdate" date DEFAULT NULL, "processedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetserviceitemstatusid" integer DEFAULT NULL, "isinstock" boolean DEFAULT NULL, "islast" boolean DEFAULT NULL, "repairsuccessynanswerid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "serviceitemtypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
@@ -1606,29 +1563,12 @@ BEGIN
     DELETE FROM dbo."assetstorage" t WHERE t."assetstorageid" = $1;
 END $$;
 
--- Silos/AssetStorage_Add
-CREATE FUNCTION dbo."usp_processassetstorage_add"("salesorderlineid" integer DEFAULT NULL, INOUT "assetcount" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."assetstorage" AS t ("salesorderlineid", "stockcagestocklocationname", "locationid") VALUES ($1, $3, $4);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Add', NULL, '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetCount=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL'));
-END $$;
-
 -- Silos/AssetStorage_Auto
 CREATE FUNCTION dbo."usp_processassetstorage_auto"()
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Auto', NULL, NULL);
-END $$;
-
--- Silos/AssetStorage_End
-CREATE FUNCTION dbo."usp_processassetstorage_end"("salesorderlineid" integer DEFAULT NULL, INOUT "assetcount" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_End', NULL, '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetCount=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL'));
 END $$;
 
 -- Silos/AssetStorage_List
@@ -6521,50 +6461,6 @@ RETURNS SETOF dbo."usp_getpicklist_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."picklistid"
 $$;
 
--- Silos/PickList
-CREATE FUNCTION dbo."usp_savepicklist"(INOUT "picklistid" integer DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "fromstocklocationid" integer DEFAULT NULL, "notes" text DEFAULT NULL, "tostocklocationid" integer DEFAULT NULL, "vehiclereg" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."picklist" AS t ("fromlocationid", "tolocationid", "fromstocklocationid", "notes", "tostocklocationid", "vehiclereg") VALUES ($2, $3, $4, $5, $6, $7) RETURNING t."picklistid" INTO "usp_savepicklist"."picklistid";
-    ELSE
-        UPDATE dbo."picklist" AS t SET "fromlocationid" = $2, "tolocationid" = $3, "fromstocklocationid" = $4, "notes" = $5, "tostocklocationid" = $6, "vehiclereg" = $7 WHERE t."picklistid" = $1;
-    END IF;
-END $$;
-
--- Silos/PickList_Abort
-CREATE FUNCTION dbo."usp_processpicklist_abort"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Abort', "usp_processpicklist_abort"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/PickList_Cancel
-CREATE FUNCTION dbo."usp_processpicklist_cancel"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Cancel', "usp_processpicklist_cancel"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/PickList_Complete
-CREATE FUNCTION dbo."usp_processpicklist_complete"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Complete', "usp_processpicklist_complete"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/PickList_Confirm
-CREATE FUNCTION dbo."usp_processpicklist_confirm"("picklistid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickList_Confirm', "usp_processpicklist_confirm"."picklistid", '@PickListID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/PickList_List
 CREATE TYPE dbo."usp_getpicklist_list_row" AS ("picklistid" integer, "fromlocationid" integer, "fromlocationname" text, "tolocationid" integer, "tolocationname" text, "pickdate" date, "picklistref" text, "trafficlightid" integer, "pickliststatusname" text, "picklistitem_handlingunitcount" integer, "picklistitem_stockcagecount" integer, "filterhandlingunitstocklocationname" text, "filterstockcagestocklocationname" text, "fromstocklocationid" integer, "fromstocklocationname" text, "tostocklocationid" integer, "tostocklocationname" text, "vehiclereg" text, "filterpickliststatusid" integer, "filterdispatchpalletstocklocationname" text, "picklistitem_dispatchpalletcount" integer, "filterdeliverypalletstocklocationname" text, "picklistitem_deliverypalletcount" integer);
 CREATE FUNCTION dbo."usp_getpicklist_list"("fromlocationid" integer DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "picklistref" text DEFAULT NULL, "datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "filterhandlingunitstocklocationname" text DEFAULT NULL, "filterstockcagestocklocationname" text DEFAULT NULL, "fromstocklocationid" integer DEFAULT NULL, "tostocklocationid" integer DEFAULT NULL, "filterpickliststatusid" integer DEFAULT NULL, "filterdispatchpalletstocklocationname" text DEFAULT NULL, "filterdeliverypalletstocklocationname" text DEFAULT NULL)
@@ -6617,26 +6513,6 @@ RETURNS SETOF dbo."usp_getpicklistitem_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."picklistitemid"
 $$;
 
--- Silos/PickListItem
-CREATE FUNCTION dbo."usp_savepicklistitem"("picklistid" integer DEFAULT NULL, INOUT "picklistitemid" integer DEFAULT NULL, "itemstocklocationname" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."picklistitem" AS t ("picklistid", "itemstocklocationname") VALUES ($1, $3) RETURNING t."picklistitemid" INTO "usp_savepicklistitem"."picklistitemid";
-    ELSE
-        UPDATE dbo."picklistitem" AS t SET "picklistid" = $1, "itemstocklocationname" = $3 WHERE t."picklistitemid" = $2;
-    END IF;
-END $$;
-
--- Silos/PickListItem_Abort
-CREATE FUNCTION dbo."usp_processpicklistitem_abort"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickListItem_Abort', NULL, NULL);
-END $$;
-
 -- Silos/PickListItem_DispatchOrderStockLocation
 CREATE TYPE dbo."usp_getpicklistitem_dispatchorderstocklocation_row" AS ("itemstocklocationname" text, "alldispatchorderassetcount" integer);
 CREATE FUNCTION dbo."usp_getpicklistitem_dispatchorderstocklocation"("itemstocklocationname" text DEFAULT NULL)
@@ -6673,27 +6549,6 @@ RETURNS SETOF dbo."usp_getpicklistitem_list_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."picklistid" = $1)
     ORDER BY t."picklistitemid"
 $$;
-
--- Silos/PickListItem_Missing
-CREATE FUNCTION dbo."usp_processpicklistitem_missing"("picklistitemid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickListItem_Missing', "usp_processpicklistitem_missing"."picklistitemid", '@PickListItemID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/PickListItem_Received
-CREATE FUNCTION dbo."usp_processpicklistitem_received"("itemstocklocationname" text DEFAULT NULL, INOUT "picklistitemid" integer DEFAULT NULL, "isunexpected" boolean DEFAULT NULL, "picklistid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."picklistitem" AS t ("itemstocklocationname", "isunexpected", "picklistid") VALUES ($1, coalesce($3, false), $4) RETURNING t."picklistitemid" INTO "usp_processpicklistitem_received"."picklistitemid";
-    ELSE
-        UPDATE dbo."picklistitem" AS t SET "itemstocklocationname" = coalesce($1, t."itemstocklocationname"), "isunexpected" = coalesce($3, false), "picklistid" = coalesce($4, t."picklistid") WHERE t."picklistitemid" = $2;
-    END IF;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessPickListItem_Received', "usp_processpicklistitem_received"."picklistitemid", '@ItemStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@PickListItemID=' || coalesce($2::text, 'NULL') || ', ' || '@IsUnexpected=' || coalesce($3::text, 'NULL') || ', ' || '@PickListID=' || coalesce($4::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- PickListItemStatus
@@ -7320,29 +7175,12 @@ RETURNS SETOF dbo."usp_getsalesorder_add_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."salesorderid"
 $$;
 
--- Silos/SalesOrder_CalcTotals
-CREATE FUNCTION dbo."usp_processsalesorder_calctotals"("salesorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "prevstockcagestocklocationid" integer DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorder" AS t SET "dispatchorderid" = coalesce($2, t."dispatchorderid"), "prevstockcagestocklocationid" = coalesce($3, t."prevstockcagestocklocationid"), "salesorderloadid" = coalesce($4, t."salesorderloadid") WHERE t."salesorderid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_CalcTotals', "usp_processsalesorder_calctotals"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL') || ', ' || '@PrevStockCageStockLocationID=' || coalesce($3::text, 'NULL') || ', ' || '@SalesOrderLoadID=' || coalesce($4::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($5::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrder_Cancel
 CREATE FUNCTION dbo."usp_processsalesorder_cancel"("salesorderid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Cancel', "usp_processsalesorder_cancel"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrder_CheckIn
-CREATE FUNCTION dbo."usp_processsalesorder_checkin"("salesorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_CheckIn', "usp_processsalesorder_checkin"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrder_Confirm
@@ -7834,14 +7672,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetserviceitem_row" LANGUAGE sql STAB
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_AssetServiceItemCalcTotals
-CREATE FUNCTION dbo."usp_processsalesorderline_assetserviceitemcalctotals"("isovernight" boolean DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals', "usp_processsalesorderline_assetserviceitemcalctotals"."salesorderlineid", '@IsOvernight=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_AuditTrail
 CREATE TYPE dbo."usp_getsalesorderline_audittrail_row" AS ("auditname" text, "audittext" text, "salesorderlineid" integer, "assetserviceitemid" integer, "salesorderno" integer, "weighbridgeticketname" text, "assetid" integer, "clientid" integer, "filerefid" integer, "hasfilerefid" integer, "hasdestructioncertificateid" integer, "destructioncertificateid" integer, "hasdropdown" boolean, "shortnotes" text, "hasnotes" boolean, "hassalesorderlinefileid" integer, "salesorderlinefileid" integer, "dispatchorderid" integer, "hasdispatchorderid" integer, "hassalesorderid" integer, "salesorderid" integer, "hasservicecontractid" integer, "servicecontractid" integer, "hasreverserepairchildassetid" integer, "hasreverserepairparentassetid" integer, "reverserepairchildassetid" integer, "reverserepairparentassetid" integer, "hasrepatassetactionid" integer, "repatassetactionid" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_audittrail"("salesorderlineid" integer DEFAULT NULL, "assetid" integer DEFAULT NULL)
@@ -7989,15 +7819,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CalcSuggestedServiceContractID', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrderLine_CalcTotals
-CREATE FUNCTION dbo."usp_processsalesorderline_calctotals"("salesorderlineid" integer DEFAULT NULL, "isovernight" boolean DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "assetid" integer DEFAULT NULL, "isupdated" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "dispatchorderid" = coalesce($3, t."dispatchorderid"), "assetid" = coalesce($4, t."assetid"), "salesorderid" = coalesce($6, t."salesorderid") WHERE t."salesorderlineid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CalcTotals', "usp_processsalesorderline_calctotals"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@IsOvernight=' || coalesce($2::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($3::text, 'NULL') || ', ' || '@AssetID=' || coalesce($4::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($5::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($6::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_CheckInChangeList
 CREATE TYPE dbo."usp_getsalesorderline_checkinchangelist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "manufacturername" text, "manufactureyear" integer, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "salesorderlineid" integer, "servicecontractname" text, "salesorderid" integer, "assetstatusname" text, "consignmentclientid" integer, "consignmentclientname" text, "salesorderno" integer, "assetid" integer, "originalservicecontractname" text, "checkedindate" date, "isservicecontractdiff" boolean);
 CREATE FUNCTION dbo."usp_getsalesorderline_checkinchangelist"("salesorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "isservicecontractdiff" boolean DEFAULT NULL)
@@ -8101,14 +7922,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_checkineditor_row" LANGUAGE sql STABLE 
     WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_CheckInPhoto
-CREATE FUNCTION dbo."usp_processsalesorderline_checkinphoto"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CheckInPhoto', NULL, NULL);
-END $$;
 
 -- Silos/SalesOrderLine_CheckedInList
 CREATE TYPE dbo."usp_getsalesorderline_checkedinlist_row" AS ("assetmatchtypename" text, "assetserialno" text, "assettypename" text, "salesorderid" integer, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "assetmodelname" text, "assetstatusname" text, "servicetypename" text, "stocklocationfullname" text, "iscurrentuser" boolean, "isrecent" boolean, "deliverypalletstocklocationname" text, "canbeprocessed" boolean, "isallinstock" boolean, "modelgroupname" text, "compositeownerclientname" text);
@@ -10403,14 +10216,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderMode_Overnight', NULL, NULL);
 END $$;
 
--- Silos/SalesOrderMode_Update
-CREATE FUNCTION dbo."usp_processsalesordermode_update"("isdisposalcheckinanddestroy" boolean DEFAULT NULL, "istriagecheckinandprocess" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "isnotcheckinphotoreq" boolean DEFAULT NULL, "isgasregulatorcheckin" boolean DEFAULT NULL, "deliverypalletstocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderMode_Update', NULL, '@IsDisposalCheckInAndDestroy=' || coalesce($1::text, 'NULL') || ', ' || '@IsTriageCheckInAndProcess=' || coalesce($2::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($3::text, 'NULL') || ', ' || '@IsNotCheckInPhotoReq=' || coalesce($4::text, 'NULL') || ', ' || '@IsGasRegulatorCheckIn=' || coalesce($5::text, 'NULL') || ', ' || '@DeliveryPalletStockLocationID=' || coalesce($6::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderStatus
 -- ----------------------------------------------------------------------------------------------------
@@ -11314,29 +11119,12 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AddDispatchPallet', "usp_processstocklocation_adddispatchpallet"."stocklocationid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($4::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($5::text, 'NULL'));
 END $$;
 
--- Silos/StockLocation_AddStockCage
-CREATE FUNCTION dbo."usp_processstocklocation_addstockcage"("consignmentclientid" integer DEFAULT NULL, "layercount" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, INOUT "stockcagestocklocationid" integer DEFAULT NULL, "parentstocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."stocklocation" AS t ("consignmentclientid", "layercount", "locationid", "isinternal", "isstockcageforeignasset", "stockcageassetmodelid", "stockcageassetstatusid", "stockcagefailurecategoryid", "stockcagemodelgroupid", "stockcageservicecontractid", "stockcagestocklocationid", "parentstocklocationname", "assettypeid", "isstockcagerepatriation", "stockcageownerclientid", "stockcagereturnreasonid") VALUES ($1, $2, $3, coalesce($4, false), coalesce($5, false), $6, $7, $8, $9, $10, $11, $12, $13, coalesce($14, false), $15, $16);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AddStockCage', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@IsInternal=' || coalesce($4::text, 'NULL') || ', ' || '@IsStockCageForeignAsset=' || coalesce($5::text, 'NULL') || ', ' || '@StockCageAssetModelID=' || coalesce($6::text, 'NULL') || ', ' || '@StockCageAssetStatusID=' || coalesce($7::text, 'NULL') || ', ' || '@StockCageFailureCategoryID=' || coalesce($8::text, 'NULL') || ', ' || '@StockCageModelGroupID=' || coalesce($9::text, 'NULL') || ', ' || '@StockCageServiceContractID=' || coalesce($10::text, 'NULL') || ', ' || '@StockCageStockLocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($12::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($13::text, 'NULL') || ', ' || '@IsStockCageRepatriation=' || coalesce($14::text, 'NULL') || ', ' || '@StockCageOwnerClientID=' || coalesce($15::text, 'NULL') || ', ' || '@StockCageReturnReasonID=' || coalesce($16::text, 'NULL'));
-END $$;
-
 -- Silos/StockLocation_AssignAllDispatchPalletDispatchLoadID
 CREATE FUNCTION dbo."usp_processstocklocation_assignalldispatchpalletdispatchloadid"()
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AssignAllDispatchPalletDispatchLoadID', NULL, NULL);
-END $$;
-
--- Silos/StockLocation_BatchAddHandlingUnit
-CREATE FUNCTION dbo."usp_processstocklocation_batchaddhandlingunit"("consignmentclientid" integer DEFAULT NULL, "handlingunitcount" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, INOUT "handlingunitstocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_BatchAddHandlingUnit', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL') || ', ' || '@HandlingUnitCount=' || coalesce($2::text, 'NULL') || ', ' || '@IsInternal=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL') || ', ' || '@ParentStockLocationID=' || coalesce($5::text, 'NULL') || ', ' || '@HandlingUnitStockLocationID=' || coalesce($6::text, 'NULL'));
 END $$;
 
 -- Silos/StockLocation_CheckInArea
@@ -11359,14 +11147,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CloseDispatchPallet', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationID=' || coalesce($2::text, 'NULL'));
 END $$;
 
--- Silos/StockLocation_CloseStockCage
-CREATE FUNCTION dbo."usp_processstocklocation_closestockcage"("locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CloseStockCage', NULL, '@LocationID=' || coalesce($1::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@Undo=' || coalesce($3::text, 'NULL'));
-END $$;
-
 -- Silos/StockLocation_CompleteDispatchLayer
 CREATE FUNCTION dbo."usp_processstocklocation_completedispatchlayer"("undo" boolean DEFAULT NULL, "dispatchlayerstocklocationid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -11381,22 +11161,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteDispatchPallet', NULL, '@DispatchPalletStockLocationID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_CompleteStockCage
-CREATE FUNCTION dbo."usp_processstocklocation_completestockcage"("locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteStockCage', NULL, '@LocationID=' || coalesce($1::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_CompleteStockLayer
-CREATE FUNCTION dbo."usp_processstocklocation_completestocklayer"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteStockLayer', NULL, NULL);
 END $$;
 
 -- Silos/StockLocation_DeliveryPalletCheckIn
@@ -11422,14 +11186,6 @@ RETURNS SETOF dbo."usp_getstocklocation_deliverypalletcheckin_row" LANGUAGE sql 
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_DeliveryPalletCheckIn
-CREATE FUNCTION dbo."usp_processstocklocation_deliverypalletcheckin"("undo" boolean DEFAULT NULL, "deliverypalletstocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DeliveryPalletCheckIn', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DeliveryPalletStockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/StockLocation_DeliveryPalletLabel
 CREATE TYPE dbo."usp_getstocklocation_deliverypalletlabel_row" AS ("locationname" text, "originatorclientname" text, "salesorderno" integer, "salesordernotext" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationnotext" text, "stocklocationtypename" text, "consignmentclientname" text);
 CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlabel"("stocklocationid" integer DEFAULT NULL)
@@ -11447,39 +11203,6 @@ RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlabel_row" LANGUAGE sql ST
     WHERE ($1 IS NULL OR t."stocklocationid" = $1)
     ORDER BY t."stocklocationid"
 $$;
-
--- Silos/StockLocation_DeliveryPalletList
-CREATE TYPE dbo."usp_getstocklocation_deliverypalletlist_row" AS ("parentstocklocationname" text, "salesorderid" integer, "salesorderlinecount" integer, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "isactive" boolean, "isnotactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "stocklocationstatusid" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlist"("salesorderid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, "stocklocationstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."parentstocklocationname",
-           t."salesorderid",
-           t."salesorderlinecount",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
-           t."trafficlightid",
-           t."isactive",
-           t."isnotactive",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."parentstocklocationid",
-           t."stocklocationstatusid"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-      AND ($2 IS NULL OR t."locationid" = $2)
-      AND ($3 IS NULL OR t."parentstocklocationid" = $3)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_DeliveryPalletParentStockLocationID
-CREATE FUNCTION dbo."usp_processstocklocation_deliverypalletparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DeliveryPalletParentStockLocationID', "usp_processstocklocation_deliverypalletparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
 
 -- Silos/StockLocation_DispatchLayerList
 CREATE TYPE dbo."usp_getstocklocation_dispatchlayerlist_row" AS ("assetcount" integer, "dispatchlayercompletedtext" text, "dispatchpalletstocklocationid" integer, "isactive" boolean, "isdispatchlayercomplete" boolean, "isnotdispatchlayercomplete" boolean, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "stocklocationno" integer, "assettypename" text);
@@ -11630,47 +11353,6 @@ RETURNS SETOF dbo."usp_getstocklocation_dispatchpalletlist_row" LANGUAGE sql STA
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_DispatchPalletParentStockLocationID
-CREATE FUNCTION dbo."usp_processstocklocation_dispatchpalletparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DispatchPalletParentStockLocationID', "usp_processstocklocation_dispatchpalletparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_GenerateStockCage
-CREATE FUNCTION dbo."usp_processstocklocation_generatestockcage"("assetid" integer DEFAULT NULL, "assetmatchtypeid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "hascheckinphoto" boolean DEFAULT NULL, "layercount" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationname" text DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_GenerateStockCage', NULL, '@AssetID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetMatchTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@AssetModelID=' || coalesce($3::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($4::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($5::text, 'NULL') || ', ' || '@HasCheckInPhoto=' || coalesce($6::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($11::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($12::text, 'NULL') || ', ' || '@ReturnReasonID=' || coalesce($13::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_HandlingUnit
-CREATE TYPE dbo."usp_getstocklocation_handlingunit_row" AS ("handlingunitstocklocationid" integer, "isactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "parentstocklocationname" text, "stocklocationid" integer, "stocklocationname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "stockcagecount" integer, "stockcagemovementcount" integer, "handlingunitmovementcount" integer, "assetcount" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_handlingunit"("stocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_handlingunit_row" LANGUAGE sql STABLE AS $$
-    SELECT t."handlingunitstocklocationid",
-           t."isactive",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."parentstocklocationid",
-           t."parentstocklocationname",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isinternal",
-           t."stockcagecount",
-           t."stockcagemovementcount",
-           t."handlingunitmovementcount",
-           t."assetcount"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_HandlingUnit
 CREATE FUNCTION dbo."usp_savestocklocation_handlingunit"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -11691,42 +11373,6 @@ RETURNS SETOF dbo."usp_getstocklocation_handlingunitlabel_row" LANGUAGE sql STAB
     WHERE ($1 IS NULL OR t."stocklocationid" = $1)
     ORDER BY t."stocklocationid"
 $$;
-
--- Silos/StockLocation_HandlingUnitList
-CREATE TYPE dbo."usp_getstocklocation_handlingunitlist_row" AS ("addedtext" text, "isactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "parentstocklocationname" text, "stocklocationid" integer, "stocklocationname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "stockcagecount" integer, "assetcount" integer, "islastadded" boolean);
-CREATE FUNCTION dbo."usp_getstocklocation_handlingunitlist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "islastadded" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_handlingunitlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedtext",
-           t."isactive",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."parentstocklocationid",
-           t."parentstocklocationname",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isinternal",
-           t."stockcagecount",
-           t."assetcount",
-           t."islastadded"
-    FROM dbo."stocklocation" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-      AND ($2 IS NULL OR t."locationid" = $2)
-      AND ($3 IS NULL OR t."parentstocklocationid" = $3)
-      AND ($5 IS NULL OR t."consignmentclientid" = $5)
-      AND (NOT coalesce($6, false) OR t."isinternal")
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_HandlingUnitParentStockLocationID
-CREATE FUNCTION dbo."usp_processstocklocation_handlingunitparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_HandlingUnitParentStockLocationID', "usp_processstocklocation_handlingunitparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
 
 -- Silos/StockLocation_ItemList
 CREATE TYPE dbo."usp_getstocklocation_itemlist_row" AS ("assetcount" integer, "hasasset" boolean, "isdispatchpallet" boolean, "ishandlingunit" boolean, "isnotdeliverypallet" boolean, "isstockcage" boolean, "itemstocklocationid" integer, "itemstocklocationname" text, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "stocklocationtypeid" integer, "stocklocationtypename" text, "hasnoasset" boolean, "locationid" integer);
@@ -11802,86 +11448,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_Overnight', NULL, NULL);
 END $$;
 
--- Silos/StockLocation_SimpleList
-CREATE TYPE dbo."usp_getstocklocation_simplelist_row" AS ("locationid" integer, "stocklocationid" integer, "salesorderid" integer, "isactive" boolean, "stocklocationname" text, "parentstocklocationname" text, "locationname" text, "stocklocationtypename" text, "parentparentstocklocationname" text, "stocklocationtypeid" integer, "isparenthandlingunit" boolean, "ishandlingunit" boolean, "isinternal" boolean, "ismoveable" boolean);
-CREATE FUNCTION dbo."usp_getstocklocation_simplelist"("stocklocationid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."locationid",
-           t."stocklocationid",
-           t."salesorderid",
-           t."isactive",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."parentstocklocationname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
-           t."parentparentstocklocationname",
-           t."stocklocationtypeid",
-           t."isparenthandlingunit",
-           t."ishandlingunit",
-           t."isinternal",
-           t."ismoveable"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
-      AND (NOT coalesce($2, false) OR t."isactive")
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_StockCage
-CREATE TYPE dbo."usp_getstocklocation_stockcage_row" AS ("layercount" integer, "locationid" integer, "locationname" text, "stockcageassettypename" text, "stockcageservicecontractid" integer, "stockcageservicecontractname" text, "stocklocationid" integer, "assetcount" integer, "stockcageassetmodelname" text, "stockcageassetstatusname" text, "stocklocationname" text, "isactive" boolean, "stockcagestocklocationid" integer, "stockcageassetstatustrafficlightid" integer, "isstockcageforeignasset" boolean, "assetmovementcount" integer, "stockcagemovementcount" integer, "stockcagefailurecategoryname" text, "stockcagemodelgroupname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "handlingunitstocklocationname" text, "stocklocationstocklocationname" text, "stockcageassetmodelid" integer, "stockcageassetstatusid" integer, "stockcagefailurecategoryid" integer, "stockcagemodelgroupid" integer, "isallcriticalfailwithwarranty" boolean, "stocklocationstatusname" text, "trafficlightid" integer, "isclosed" boolean, "isempty" boolean, "iscomplete" boolean, "ischeckedinservicecontractreq" boolean, "isnotclosed" boolean, "assettypeid" integer, "dispatchorderid" integer, "closedtext" text, "completedtext" text, "addedtext" text, "isstockcagerepatriation" boolean, "stockcageownerclientid" integer, "stockcageownerclientname" text, "stockcagereturnreasonid" integer, "stockcagereturnreasonname" text, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getstocklocation_stockcage"("stocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_stockcage_row" LANGUAGE sql STABLE AS $$
-    SELECT t."layercount",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."stockcageassettypename",
-           t."stockcageservicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
-           t."stocklocationid",
-           t."assetcount",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."isactive",
-           t."stockcagestocklocationid",
-           t."stockcageassetstatustrafficlightid",
-           t."isstockcageforeignasset",
-           t."assetmovementcount",
-           t."stockcagemovementcount",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isinternal",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."stockcageassetmodelid",
-           t."stockcageassetstatusid",
-           t."stockcagefailurecategoryid",
-           t."stockcagemodelgroupid",
-           t."isallcriticalfailwithwarranty",
-           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
-           t."trafficlightid",
-           t."isclosed",
-           t."isempty",
-           t."iscomplete",
-           t."ischeckedinservicecontractreq",
-           t."isnotclosed",
-           t."assettypeid",
-           t."dispatchorderid",
-           t."closedtext",
-           t."completedtext",
-           t."addedtext",
-           t."isstockcagerepatriation",
-           t."stockcageownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
-           t."stockcagereturnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."stockcagereturnreasonid"),
-           t."isgasregulator"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_StockCage
 CREATE FUNCTION dbo."usp_savestocklocation_stockcage"("isactive" boolean DEFAULT NULL, "layercount" integer DEFAULT NULL, INOUT "stocklocationid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -11893,33 +11459,6 @@ BEGIN
         UPDATE dbo."stocklocation" AS t SET "isactive" = coalesce($1, false), "layercount" = $2 WHERE t."stocklocationid" = $3;
     END IF;
 END $$;
-
--- Silos/StockLocation_StockCageByHandlingUnitList
-CREATE TYPE dbo."usp_getstocklocation_stockcagebyhandlingunitlist_row" AS ("addedtext" text, "assetcount" integer, "consignmentclientname" text, "isactive" boolean, "isinternal" boolean, "isstockcageforeignasset" boolean, "layercount" integer, "stockcageassetmodelname" text, "stockcageassetstatusname" text, "stockcageassettypename" text, "stockcagefailurecategoryname" text, "stockcagemodelgroupname" text, "stockcageservicecontractname" text, "stocklocationid" integer, "stocklocationname" text, "handlingunitstocklocationid" integer, "trafficlightid" integer, "stocklocationstatusname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_stockcagebyhandlingunitlist"("handlingunitstocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_stockcagebyhandlingunitlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedtext",
-           t."assetcount",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isactive",
-           t."isinternal",
-           t."isstockcageforeignasset",
-           t."layercount",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
-           t."stockcageassettypename",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."handlingunitstocklocationid",
-           t."trafficlightid",
-           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid")
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."handlingunitstocklocationid" = $1)
-    ORDER BY t."stocklocationid"
-$$;
 
 -- Silos/StockLocation_StockCageCount
 CREATE TYPE dbo."usp_getstocklocation_stockcagecount_row" AS ("locationid" integer, "stockcagecount" integer, "stockcageservicecontractid" integer, "isstockcageforeignasset" boolean, "consignmentclientid" integer, "isinternal" boolean, "stockcageassetmodelid" integer, "stockcageassetstatusid" integer, "stockcagefailurecategoryid" integer, "stockcagemodelgroupid" integer, "assettypeid" integer, "isstockcagerepatriation" boolean, "stockcageownerclientid" integer, "stockcagereturnreasonid" integer);
@@ -11969,68 +11508,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelabel_row" LANGUAGE sql STABLE 
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_StockCageList
-CREATE TYPE dbo."usp_getstocklocation_stockcagelist_row" AS ("isactive" boolean, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "assetcount" integer, "layercount" integer, "stockcageassetmodelid" integer, "stockcageassetmodelname" text, "stockcageassetstatusid" integer, "stockcageassetstatusname" text, "stockcageassettypename" text, "stockcageservicecontractid" integer, "stockcageservicecontractname" text, "locationname" text, "addedtext" text, "stockcagefailurecategoryid" integer, "stockcagefailurecategoryname" text, "stockcagemodelgroupid" integer, "stockcagemodelgroupname" text, "consignmentclientid" integer, "consignmentclientname" text, "handlingunitstocklocationname" text, "stocklocationstocklocationname" text, "stocklocationstocklocationid" integer, "stocklocationstatusname" text, "trafficlightid" integer, "filterstocklocationstatusid" integer, "assettypeid" integer, "dayssincelastassetauditstocktake" text, "dayssincelastnonassetauditstocktake" text, "lastassetauditstocktakedate" date, "lastnonassetauditstocktakedate" date, "stockcageownerclientid" integer, "stockcageownerclientname" text, "stockcagereturnreasonid" integer, "stockcagereturnreasonname" text, "workflowtypename" text, "isinternal" boolean, "isstockcageforeignasset" boolean, "isstockcagerepatriation" boolean);
-CREATE FUNCTION dbo."usp_getstocklocation_stockcagelist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, "addeddate" date DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "filterstocklocationstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "lastassetauditstocktakedatefrom" date DEFAULT NULL, "lastassetauditstocktakedateto" date DEFAULT NULL, "lastnonassetauditstocktakedatefrom" date DEFAULT NULL, "lastnonassetauditstocktakedateto" date DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isactive",
-           t."locationid",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."assetcount",
-           t."layercount",
-           t."stockcageassetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
-           t."stockcageassetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
-           t."stockcageassettypename",
-           t."stockcageservicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."addedtext",
-           t."stockcagefailurecategoryid",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
-           t."stockcagemodelgroupid",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."stocklocationstocklocationid",
-           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
-           t."trafficlightid",
-           t."filterstocklocationstatusid",
-           t."assettypeid",
-           t."dayssincelastassetauditstocktake",
-           t."dayssincelastnonassetauditstocktake",
-           t."lastassetauditstocktakedate",
-           t."lastnonassetauditstocktakedate",
-           t."stockcageownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
-           t."stockcagereturnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."stockcagereturnreasonid"),
-           t."workflowtypename",
-           t."isinternal",
-           t."isstockcageforeignasset",
-           t."isstockcagerepatriation"
-    FROM dbo."stocklocation" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-      AND ($2 IS NULL OR t."locationid" = $2)
-      AND ($4 IS NULL OR t."stockcageassetmodelid" = $4)
-      AND ($5 IS NULL OR t."stockcageassetstatusid" = $5)
-      AND ($6 IS NULL OR t."stockcageservicecontractid" = $6)
-      AND ($8 IS NULL OR t."stockcagefailurecategoryid" = $8)
-      AND ($9 IS NULL OR t."stockcagemodelgroupid" = $9)
-      AND ($10 IS NULL OR t."consignmentclientid" = $10)
-      AND ($14 IS NULL OR t."assettypeid" = $14)
-      AND ($19 IS NULL OR t."stockcageownerclientid" = $19)
-      AND ($20 IS NULL OR t."stockcagereturnreasonid" = $20)
-      AND (NOT coalesce($21, false) OR t."isinternal")
-      AND (NOT coalesce($22, false) OR t."isstockcageforeignasset")
-      AND (NOT coalesce($23, false) OR t."isstockcagerepatriation")
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_StockCageMixedAsset
 CREATE FUNCTION dbo."usp_processstocklocation_stockcagemixedasset"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -12075,73 +11552,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagemixedassetlist_row" LANGUAGE sq
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_StockCageParentStockLocationID
-CREATE FUNCTION dbo."usp_processstocklocation_stockcageparentstocklocationid"("parentstocklocationname" text DEFAULT NULL, "stocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_StockCageParentStockLocationID', "usp_processstocklocation_stockcageparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_StockCageSearch
-CREATE TYPE dbo."usp_getstocklocation_stockcagesearch_row" AS ("isinternal" boolean, "stockcagestocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_stockcagesearch"()
-RETURNS SETOF dbo."usp_getstocklocation_stockcagesearch_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isinternal",
-           t."stockcagestocklocationname"
-    FROM dbo."stocklocation" t
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_StockCageSimpleList
-CREATE TYPE dbo."usp_getstocklocation_stockcagesimplelist_row" AS ("handlingunitstocklocationid" integer, "stocklocationid" integer, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_stockcagesimplelist"()
-RETURNS SETOF dbo."usp_getstocklocation_stockcagesimplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."handlingunitstocklocationid",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
-    FROM dbo."stocklocation" t
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_StockLayerList
-CREATE TYPE dbo."usp_getstocklocation_stocklayerlist_row" AS ("assetcount" integer, "isactive" boolean, "isstocklayercomplete" boolean, "stocklayercompletedtext" text, "stocklocationid" integer, "stocklocationname" text, "isnotstocklayercomplete" boolean, "stockcagestocklocationid" integer, "stocklocationstatusname" text, "trafficlightid" integer, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "stocklocationno" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_stocklayerlist"("isactive" boolean DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_stocklayerlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetcount",
-           t."isactive",
-           t."isstocklayercomplete",
-           t."stocklayercompletedtext",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."isnotstocklayercomplete",
-           t."stockcagestocklocationid",
-           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
-           t."trafficlightid",
-           t."stockcagestocklocationname",
-           t."stocklayerstocklocationname",
-           t."stocklocationno"
-    FROM dbo."stocklocation" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-      AND ($2 IS NULL OR t."stockcagestocklocationid" = $2)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_StockLayerSimpleList
-CREATE TYPE dbo."usp_getstocklocation_stocklayersimplelist_row" AS ("isactive" boolean, "stockcagestocklocationid" integer, "stocklocationid" integer, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_stocklayersimplelist"("isactive" boolean DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_stocklayersimplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isactive",
-           t."stockcagestocklocationid",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
-    FROM dbo."stocklocation" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-      AND ($2 IS NULL OR t."stockcagestocklocationid" = $2)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_StockLocation
 CREATE FUNCTION dbo."usp_savestocklocation_stocklocation"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -12165,21 +11575,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stocklocationlist_row" LANGUAGE sql STAB
     FROM dbo."stocklocation" t
     WHERE (NOT coalesce($1, false) OR t."isactive")
       AND ($2 IS NULL OR t."locationid" = $2)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_StockTakeSearch
-CREATE TYPE dbo."usp_getstocklocation_stocktakesearch_row" AS ("parenthandlingunitstocklocationname" text, "stocklocationname" text, "stocktakeitemstatusid" integer, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "ishandlingunit" boolean, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_stocktakesearch"("parenthandlingunitstocklocationname" text DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_stocktakesearch_row" LANGUAGE sql STABLE AS $$
-    SELECT t."parenthandlingunitstocklocationname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."stocktakeitemstatusid",
-           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
-           t."stocktakestocklocationid",
-           t."ishandlingunit",
-           t."trafficlightid"
-    FROM dbo."stocklocation" t
     ORDER BY t."stocklocationid"
 $$;
 
@@ -12544,18 +11939,6 @@ RETURNS SETOF dbo."usp_getstocktake_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."stocktakeid"
 $$;
 
--- Silos/StockTake
-CREATE FUNCTION dbo."usp_savestocktake"("locationid" integer DEFAULT NULL, INOUT "stocktakeid" integer DEFAULT NULL, "stocktaketypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."stocktake" AS t ("locationid", "stocktaketypeid", "consignmentclientid") VALUES ($1, $3, $4) RETURNING t."stocktakeid" INTO "usp_savestocktake"."stocktakeid";
-    ELSE
-        UPDATE dbo."stocktake" AS t SET "locationid" = $1, "stocktaketypeid" = $3, "consignmentclientid" = $4 WHERE t."stocktakeid" = $2;
-    END IF;
-END $$;
-
 -- Silos/StockTake_Simple
 CREATE TYPE dbo."usp_getstocktake_simple_row" AS ("stocktakeid" integer, "stocktakefullname" text, "isstockcageassetwithoutresort" boolean, "isdispatchpalletassetwithresort" boolean);
 CREATE FUNCTION dbo."usp_getstocktake_simple"("stocktakeid" integer DEFAULT NULL)
@@ -12568,30 +11951,6 @@ RETURNS SETOF dbo."usp_getstocktake_simple_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."stocktakeid" = $1)
     ORDER BY t."stocktakeid"
 $$;
-
--- Silos/Stocktake_CalcTotals
-CREATE FUNCTION dbo."usp_processstocktake_calctotals"("stocktakeid" integer DEFAULT NULL, "issystem" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktake_CalcTotals', "usp_processstocktake_calctotals"."stocktakeid", '@StocktakeID=' || coalesce($1::text, 'NULL') || ', ' || '@IsSystem=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/Stocktake_Cancel
-CREATE FUNCTION dbo."usp_processstocktake_cancel"("stocktakeid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktake_Cancel', "usp_processstocktake_cancel"."stocktakeid", '@StocktakeID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/Stocktake_Complete
-CREATE FUNCTION dbo."usp_processstocktake_complete"("stocktakeid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktake_Complete', "usp_processstocktake_complete"."stocktakeid", '@StocktakeID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/Stocktake_List
 CREATE TYPE dbo."usp_getstocktake_list_row" AS ("locationid" integer, "locationname" text, "stocktakeid" integer, "stocktakeref" text, "stocktaketypeid" integer, "stocktaketypename" text, "stocktakedate" date, "consignmentclientid" integer, "consignmentclientname" text, "stocktakestatusid" integer, "stocktakestatusname" text, "trafficlightid" integer);
@@ -12859,18 +12218,6 @@ RETURNS SETOF dbo."usp_getstocktakeitem_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/StocktakeItem
-CREATE FUNCTION dbo."usp_savestocktakeitem"("stocklocationname" text DEFAULT NULL, INOUT "stocktakeitemid" integer DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL, "parenthandlingunitstocklocationname" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."stocktakeitem" AS t ("stocklocationname", "stocktakestocklocationid", "parenthandlingunitstocklocationname") VALUES ($1, $3, $4) RETURNING t."stocktakeitemid" INTO "usp_savestocktakeitem"."stocktakeitemid";
-    ELSE
-        UPDATE dbo."stocktakeitem" AS t SET "stocklocationname" = $1, "stocktakestocklocationid" = $3, "parenthandlingunitstocklocationname" = $4 WHERE t."stocktakeitemid" = $2;
-    END IF;
-END $$;
-
--- Silos/StocktakeItem
 CREATE FUNCTION dbo."usp_deletestocktakeitem"("stocktakeitemid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -12975,15 +12322,6 @@ BEGIN
     DELETE FROM dbo."stocktakestocklocation" t WHERE t."stocktakestocklocationid" = $1;
 END $$;
 
--- Silos/StocktakeStockLocation_Complete
-CREATE FUNCTION dbo."usp_processstocktakestocklocation_complete"("stocktakestocklocationid" integer DEFAULT NULL, "ynanswerid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."stocktakestocklocation" AS t SET "ynanswerid" = coalesce($2, t."ynanswerid") WHERE t."stocktakestocklocationid" = $1;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktakeStockLocation_Complete', "usp_processstocktakestocklocation_complete"."stocktakestocklocationid", '@StocktakeStockLocationID=' || coalesce($1::text, 'NULL') || ', ' || '@YNAnswerID=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/StocktakeStockLocation_DispatchPallet
 CREATE FUNCTION dbo."usp_savestocktakestocklocation_dispatchpallet"("stocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, INOUT "stocktakestocklocationid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -13045,14 +12383,6 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_simplelist_row" LANGUAGE sql ST
       AND ($2 IS NULL OR t."stocktakeid" = $2)
     ORDER BY t."stocktakestocklocationid"
 $$;
-
--- Silos/StocktakeStockLocation_StockCage
-CREATE FUNCTION dbo."usp_savestocktakestocklocation_stockcage"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."stocktakestocklocation" DEFAULT VALUES;
-END $$;
 
 -- Silos/StocktakeStockLocation_StockCageList
 CREATE TYPE dbo."usp_getstocktakestocklocation_stockcagelist_row" AS ("completedbyuserinitials" text, "completeddatetime" timestamp, "expectedcount" integer, "isnotcomplete" boolean, "missingcount" integer, "originalcount" integer, "pendingcount" integer, "stocklocationname" text, "stocktakeid" integer, "stocktakestatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "unexpectedcount" integer, "tempstockcagestocklocationid" integer, "tempstockcagestocklocationname" text, "locationname" text, "parentstocklocationfullname" text, "foundinassetauditcount" integer, "stocklocationid" integer);
