@@ -965,6 +965,7 @@ Namespace Constants
             StockCageAssetWithoutResort = 3
             AssetAudit = 4
             DispatchPalletAssetsWithReSort = 5
+            HandlingUnit = 6
         End Enum
 
         Public Enum TrafficLight
@@ -3353,13 +3354,14 @@ Namespace Constants
         End Enum
 
         ''' <summary>
-        ''' Admin and System are 1 and 2 here but 521 and 522 in DBSecurityGroup. Numbers 4, 5, 7 to
+        ''' Admin and System are 1 and 2 here but 521 and 522 in DBSecurityGroup. Numbers 5, 7 to
         ''' 25 and 27 have no member.
         ''' </summary>
         Public Enum DBUserRole
             Admin = 1
             System = 2
             Operative = 3
+            Sales = 4
             Client = 6
             SuperUser = 26
             ClientWithInvoicing = 28

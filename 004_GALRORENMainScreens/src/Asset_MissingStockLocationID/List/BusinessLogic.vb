@@ -196,7 +196,7 @@ Public Class BusinessLogic
             .LastProcessedDateToFilterDatePicker.Value = GALROREN.Common.Helpers.APSV.SysDate
             ' Users in the Sales role get their own user ID as the default processed-by filter.
             ' Everyone else gets no user filter.
-            .LastProcessedByUIDFilterComboBox.SelectedValue = If(RalnoRo.WinForms.Settings.WFSV.CurrentUser.UserRoleID = Common.Enums.UserRole.Sales,
+            .LastProcessedByUIDFilterComboBox.SelectedValue = If(RalnoRo.WinForms.Settings.WFSV.CurrentUser.UserRoleID = Common.DAL.Constants.Enums.DBUserRole.Sales,
                                                         RalnoRo.WinForms.Settings.WFSV.CurrentUser.UserID, CType(Nothing, Integer?))
             .LocationIDFilterComboBox.SelectedValue = Nothing
             ' set AssetTypeID first as changing this selIndex sets up AssetModelIDFilterComboBox and ServiceContractIDFilterComboBox as a dependency of it.

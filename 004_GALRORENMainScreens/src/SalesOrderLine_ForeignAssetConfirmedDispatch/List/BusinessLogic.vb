@@ -82,23 +82,23 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
                     Case GRID_VIEWDISPATCHORDERBUTTON
                         ' Rows without an originator client open nothing. The dispatch order list
                         ' opens filtered to this consignment client, with the originator as the
-                        ' dispatch-to client and status Confirmed.
+                        ' dispatch-to client and status Open.
                         If Not (row.Value(.Grid_Columns.OriginatorClientID) Is Nothing) Then
                             App.MainForm.OpenScreen(GetType(Screens.DispatchOrder.List.Configuration),
                                                         New Screens.DispatchOrder.List.SpawnParameters With {.ConsignmentClientID = row.Value(Fields.Grid_Columns.ConsignmentClientID),
                                                         .DispatchToClientID = row.Value(Fields.Grid_Columns.OriginatorClientID),
-                                                        .FilterDispatchOrderStatusID = CType(Common.Enums.DispatchOrderStatus.Confirmed, Integer)}, False)
+                                                        .FilterDispatchOrderStatusID = CType(Common.DAL.Constants.Enums.DispatchOrderStatus.Open, Integer)}, False)
                         End If
 
                     Case GRID_VIEWSALESORDERLINE_BATCHDESTRUCTIONAPPROVALBUTTON
                         If Not (row.Value(.Grid_Columns.OriginatorClientID) Is Nothing) Then
                             ' The destruction approval date defaults to the system date, and asset
-                            ' matching is set to Source.
+                            ' matching is set to ForeignAssetConfirmed.
                             App.MainForm.OpenScreen(GetType(Screens.SalesOrderLine_BatchDestructionApproval.Details.Configuration),
                                                     New Screens.SalesOrderLine_BatchDestructionApproval.Details.SpawnParameters With {.AssetTypeID = row.Value(Fields.Grid_Columns.AssetTypeID),
                                                                                                                                      .ConsignmentClientID = row.Value(Fields.Grid_Columns.ConsignmentClientID),
                                                                                                                                      .DestructionApprovedDate = Common.Helpers.APSV.SysDate,
-                                                                                                                                     .FilterAssetMatchTypeID = CType(Common.Enums.AssetMatchType.Source, Integer),
+                                                                                                                                     .FilterAssetMatchTypeID = CType(Common.DAL.Constants.Enums.AssetMatchType.ForeignAssetConfirmed, Integer),
                                                                                                                                      .OriginatorClientID = row.Value(Fields.Grid_Columns.OriginatorClientID)}, False)
                         End If
                 End Select

@@ -47,7 +47,7 @@ Public Class DataBinder
 
     End Sub
 
-    ''' <summary>Loads the originator client list; the selection is cleared on first load only.</summary>
+    ''' <summary>Loads the originator client list; the selection is cleared on first load only, then set from the spawn call.</summary>
     Public Sub RefreshMainFilters()
         With _cfg.Fields
             RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = True
@@ -59,6 +59,9 @@ Public Class DataBinder
             FILTER_PANEL_DATA.OriginatorClientID_CACHEITEM = GALROREN.Common.Helpers.APSV.DataLayer.Client_SimpleList.Get(Nothing, False, False, False, False, False, False, False, False, Nothing)
             If Not FILTER_PANEL_DATA.OriginatorClientID_CACHEITEM.Success Then Throw New GALROREN.Common.Structures.ScreenDataException(FILTER_PANEL_DATA.OriginatorClientID_CACHEITEM, False, False)
             .OriginatorClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.OriginatorClientID_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Client_SimpleList.Fields.CLIENTID, GALROREN.Common.DAL.Silos.Client_SimpleList.Fields.CLIENTNAME)
+            If Not _cfg.IsInitialised AndAlso _cfg.SpawnParameters IsNot Nothing AndAlso _cfg.SpawnParameters.OriginatorClientID.HasValue Then
+                .OriginatorClientIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.OriginatorClientID
+            End If
 
             RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
             If Filters_IsValid() Then

@@ -91,7 +91,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedSummary.List
 
       Select Case buttonName
 
-        Case f.Grid_Columns.ForeignAssetOriginatorClientEmailerButton.Name
+        Case GRID_FOREIGNASSETORIGINATORCLIENTEMAILERBUTTON
 
           Try
             ' Same gate as the all-clients button: queueing happens only after the pre-check
@@ -108,15 +108,15 @@ Namespace SalesOrderLine_ForeignAssetConfirmedSummary.List
           _cfg.BusinessLogic.ForeignAssetOriginatorClientEmailer(row)
 
         ' Each view/edit button does nothing when the row has no originator client id.
-        Case f.Grid_Columns.ViewSalesOrderLine_ForeignAssetConfirmedDispatchButton.Name
+        Case GRID_VIEWSALESORDERLINE_FOREIGNASSETCONFIRMEDDISPATCHBUTTON
           If row.Value(f.Grid_Columns.OriginatorClientID) Is Nothing Then Return
           App.MainForm.OpenScreen(GetType(SalesOrderLine_ForeignAssetConfirmedDispatch.List.Configuration), New SalesOrderLine_ForeignAssetConfirmedDispatch.List.SpawnParameters() With {.OriginatorClientID = row.Value(f.Grid_Columns.OriginatorClientID)})
 
-        Case f.Grid_Columns.ViewSalesOrderLine_ForeignAssetConfirmedBreakdownButton.Name
+        Case GRID_VIEWSALESORDERLINE_FOREIGNASSETCONFIRMEDBREAKDOWNBUTTON
           If row.Value(f.Grid_Columns.OriginatorClientID) Is Nothing Then Return
           App.MainForm.OpenScreen(GetType(SalesOrderLine_ForeignAssetConfirmedBreakdown.List.Configuration), New SalesOrderLine_ForeignAssetConfirmedBreakdown.List.SpawnParameters() With {.OriginatorClientID = row.Value(f.Grid_Columns.OriginatorClientID)})
 
-        Case f.Grid_Columns.EditClientButton.Name
+        Case GRID_EDITCLIENTBUTTON
           If row.Value(f.Grid_Columns.OriginatorClientID) Is Nothing Then Return
           App.MainForm.OpenScreen(GetType(Client.Details.Configuration), New Client.Details.SpawnParameters() With {.ClientID = row.Value(f.Grid_Columns.OriginatorClientID)})
 
@@ -137,7 +137,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedSummary.List
       ' control. It also opens with update permission if that item is neither a data action nor
       ' modal.
       If f.Grid_Columns.GridDropdownButton.DropDownButtonMenuItems(2).ControlPermissions.CurrentPermissionType = PermissionType.FullControl OrElse (f.Grid_Columns.GridDropdownButton.DropDownButtonMenuItems(2).ControlPermissions.CurrentPermissionType = PermissionType.Update AndAlso Not f.Grid_Columns.GridDropdownButton.DropDownButtonMenuItems(2).IsDataAction AndAlso Not f.Grid_Columns.GridDropdownButton.DropDownButtonMenuItems(2).ControlPermissions.IsModal) Then
-        Grid_ButtonClick(sender, f.Grid_Columns.ViewSalesOrderLine_ForeignAssetConfirmedBreakdownButton.Name, row)
+        Grid_ButtonClick(sender, GRID_VIEWSALESORDERLINE_FOREIGNASSETCONFIRMEDBREAKDOWNBUTTON, row)
       End If
 
     End Sub

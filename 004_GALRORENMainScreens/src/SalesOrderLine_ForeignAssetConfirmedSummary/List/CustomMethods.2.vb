@@ -83,10 +83,10 @@ Namespace SalesOrderLine_ForeignAssetConfirmedSummary.List
 
 			Dim vs = New List(Of RalnoRo.WinForms.Layout.Views.ViewSection)
 
-			' The three header rows (32 + 32 + 29 = 93 points) plus the 20 points of vertical
-			' column padding must fit inside this fixed 118-point band.
+			' The three header rows (32 + 32 + 29 = 93 pixels) plus the 20 points of vertical
+			' column padding must fit inside this fixed 118-pixel band.
 			vs.Add(New RalnoRo.WinForms.Layout.Views.ViewSection With {
-					.HeightSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Points,
+					.HeightSizeType = SizeType.Absolute,
 					.Height = 118
 			   })
 
@@ -94,50 +94,50 @@ Namespace SalesOrderLine_ForeignAssetConfirmedSummary.List
 			  New RalnoRo.WinForms.Layout.Views.ViewColumn With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
 			vs(0).ViewColumns(0).AddViewRow(
 			  New RalnoRo.WinForms.Layout.Views.ViewRow With {
-				 .HeightSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Points,
+				 .HeightSizeType = SizeType.Absolute,
 				 .Height = 32
 			  })
 			' The title takes 100 percent of the row, which is the width left after the fixed
-			' 300-point user info cell.
+			' 300-pixel user info cell.
 			vs(0).ViewColumns(0).ViewRows(0).ViewCells.Add(
 			  New RalnoRo.WinForms.Layout.Views.ViewCell With {
 				.Control = _cfg.Fields.HeaderPanelTitleLabel,
-				.WidthSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Percent,
+				.WidthSizeType = SizeType.Percent,
 				.Width = 100
 			  })
 			vs(0).ViewColumns(0).ViewRows(0).ViewCells.Add(
 			  New RalnoRo.WinForms.Layout.Views.ViewCell With {
 				.Control = _cfg.Fields.HeaderPanelUserInfoLabel,
-				.WidthSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Points,
+				.WidthSizeType = SizeType.Absolute,
 				.Width = 300
 			  })
 
 			vs(0).ViewColumns(0).AddViewRow(
 			  New RalnoRo.WinForms.Layout.Views.ViewRow With {
-				 .HeightSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Points,
+				 .HeightSizeType = SizeType.Absolute,
 				 .Height = 32
 			  })
 			vs(0).ViewColumns(0).ViewRows(1).ViewCells.Add(
 			  New RalnoRo.WinForms.Layout.Views.ViewCell With {
 				.Control = _cfg.Fields.HeaderPanelSubTitleLabel,
-				.WidthSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Percent,
+				.WidthSizeType = SizeType.Percent,
 				.Width = 100
 			  })
 
 			vs(0).ViewColumns(0).AddViewRow(
 			  New RalnoRo.WinForms.Layout.Views.ViewRow With {
-				 .HeightSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Points,
+				 .HeightSizeType = SizeType.Absolute,
 				 .Height = 29
 			  })
 			vs(0).ViewColumns(0).ViewRows(2).ViewCells.Add(
 			  New RalnoRo.WinForms.Layout.Views.ViewCell With {
 				.Control = _cfg.Fields.ForeignAssetOriginatorClientEmailer_AllClientsButton,
-				.WidthSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Points,
+				.WidthSizeType = SizeType.Absolute,
 				.Width = 206,
 				 .Padding = New Padding(0, 0, 10, 0)
 			  })
 			' This empty cell fills the rest of the row, so the e-mail button keeps its fixed
-			' 206-point width at the left.
+			' 206-pixel width at the left.
 			vs(0).ViewColumns(0).ViewRows(2).ViewCells.Add(New RalnoRo.WinForms.Layout.Views.ViewCell)
 
 			vs.Add(New RalnoRo.WinForms.Layout.Views.ViewSection)
@@ -166,20 +166,20 @@ Namespace SalesOrderLine_ForeignAssetConfirmedSummary.List
 			Dim vs = New List(Of RalnoRo.WinForms.Layout.Views.ViewSection)
 
 			vs.Add(New RalnoRo.WinForms.Layout.Views.ViewSection With {
-					 .HeightSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Percent,
+					 .HeightSizeType = SizeType.Percent,
 					 .Height = 100
 			   })
-			vs(0).AddViewColumn(New RalnoRo.WinForms.Layout.Views.ViewColumn With {.WidthSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Percent, .Width = 100, .Padding = New Padding(10, 10, 10, 10)})
+			vs(0).AddViewColumn(New RalnoRo.WinForms.Layout.Views.ViewColumn With {.WidthSizeType = SizeType.Percent, .Width = 100, .Padding = New Padding(10, 10, 10, 10)})
 
 			vs(0).ViewColumns(0).AddViewRow(
 				  New RalnoRo.WinForms.Layout.Views.ViewRow With {
-					.HeightSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Percent,
+					.HeightSizeType = SizeType.Percent,
 					.Height = 100
 				  })
 			vs(0).ViewColumns(0).ViewRows(0).ViewCells.Add(
 				New RalnoRo.WinForms.Layout.Views.ViewCell With {
 				  .Control = _cfg.Fields.Grid,
-				  .WidthSizeType = RalnoRo.WinForms.Layout.Views.SizeType.Percent,
+				  .WidthSizeType = SizeType.Percent,
 				  .Width = 100,
 				  .Padding = New Padding(0, 0, 0, 6)
 				})

@@ -92,12 +92,12 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 					ElseIf e.Alt And e.KeyCode = Keys.F Then
 						' The shortcut only runs the filter when the button itself is allowed, so
 						' Alt+F cannot bypass the button's permission.
-						If .Fields.FilterPanelFilterButton.ControlPermissions.CurrentPermissionType = DisplayAndAllow Then
+						If .Fields.FilterPanelFilterButton.ControlPermissions.CurrentPermissionType = Allow Then
 							.Fields.FilterPanelFilterButton.Select()
 							.BusinessLogic.FilterButton_Click(Nothing, Nothing)
 						End If
 					ElseIf e.Alt And e.KeyCode = Keys.L Then
-						If .Fields.FilterPanelClearButton.ControlPermissions.CurrentPermissionType = DisplayAndAllow Then
+						If .Fields.FilterPanelClearButton.ControlPermissions.CurrentPermissionType = Allow Then
 							.Fields.FilterPanelClearButton.Select()
 							.BusinessLogic.ClearFilterButton_Click(Nothing, Nothing)
 						End If
@@ -128,7 +128,7 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 			   _cfg.Fields.Grid.IsDirty OrElse
 			   Not Grid_DATA.IsValid Then
 				_cfg.DataBinder.Refresh_Grid()
-				_cfg.Fields.Grid.ControlPermissions.DependencyPermissionType = DisplayAndAllow
+				_cfg.Fields.Grid.ControlPermissions.DependencyPermissionType = Allow
 			End If
 		End Sub
 #End Region
@@ -138,7 +138,7 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 		Public Sub Grid_ButtonClick(sender As Object, buttonName As String, row As GridRow)
 			With _cfg.Fields
 				Select Case buttonName
-					Case Fields.Grid_Columns.EditAssetButton.Name
+					Case GRID_EDITASSETBUTTON
 						' Rows without a SalesOrderLineID are ignored by both buttons.
 						If row.Value(Fields.Grid_Columns.SalesOrderLineID) IsNot Nothing Then
 							App.MainForm.OpenScreen(
@@ -146,7 +146,7 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 								New Asset.Details.SpawnParameters With {.AssetID = row.Value(Fields.Grid_Columns.AssetID)})
 						End If
 
-					Case Fields.Grid_Columns.EditSalesOrderButton.Name
+					Case GRID_EDITSALESORDERBUTTON
 						If row.Value(Fields.Grid_Columns.SalesOrderLineID) IsNot Nothing Then
 							App.MainForm.OpenScreen(
 								GetType(GALROREN.Main.Screens.SalesOrder.Details.Configuration),
@@ -225,9 +225,9 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 			Try
 				With _cfg.Fields
 					If _cfg.DataBinder.Filters_IsValid Then
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndAllow
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Allow
 					Else
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndDisable
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Disabled
 					End If
 
 					' A new client makes the current sales order invalid, so it is cleared and the
@@ -235,9 +235,9 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 					.SalesOrderID = Nothing
 					.SalesOrderIDFilterSelector.Value = Nothing
 					If .ConsignmentClientIDFilterComboBox.SelectedValue IsNot Nothing Then
-						.SalesOrderIDFilterSelector_Button.ControlPermissions.DependencyPermissionType = DisplayAndAllow
+						.SalesOrderIDFilterSelector_Button.ControlPermissions.DependencyPermissionType = Allow
 					Else
-						.SalesOrderIDFilterSelector_Button.ControlPermissions.DependencyPermissionType = DisplayAndDisable
+						.SalesOrderIDFilterSelector_Button.ControlPermissions.DependencyPermissionType = Disabled
 					End If
 
 					' Any filter change drops the cached result and hides the grid until Filter is
@@ -267,9 +267,9 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 			Try
 				With _cfg.Fields
 					If _cfg.DataBinder.Filters_IsValid Then
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndAllow
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Allow
 					Else
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndDisable
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Disabled
 					End If
 
 					Grid_DATA.CacheItem = Nothing
@@ -297,9 +297,9 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 			Try
 				With _cfg.Fields
 					If _cfg.DataBinder.Filters_IsValid Then
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndAllow
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Allow
 					Else
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndDisable
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Disabled
 					End If
 
 					Grid_DATA.CacheItem = Nothing
@@ -327,9 +327,9 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 			Try
 				With _cfg.Fields
 					If _cfg.DataBinder.Filters_IsValid Then
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndAllow
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Allow
 					Else
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndDisable
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Disabled
 					End If
 
 					Grid_DATA.CacheItem = Nothing
@@ -357,9 +357,9 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 			Try
 				With _cfg.Fields
 					If _cfg.DataBinder.Filters_IsValid Then
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndAllow
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Allow
 					Else
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndDisable
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Disabled
 					End If
 
 					Grid_DATA.CacheItem = Nothing
@@ -387,9 +387,9 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 			Try
 				With _cfg.Fields
 					If _cfg.DataBinder.Filters_IsValid Then
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndAllow
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Allow
 					Else
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = DisplayAndDisable
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = Disabled
 					End If
 
 					' The chosen location is also handed to FilterAutoPopulateHelper.

@@ -79,7 +79,7 @@ Public Class Configuration
 
         'Permission Security Check
         If WFSV.CurrentUser.SecurityContext.GetPermissionType("Stocktake") = RalnoRo.WinForms.Security.PermissionType.AccessDenied Then
-            AccessDenied($"User has Access Denied permission for {RalnoRo.WinForms.Constants.InternalSecurityGroup.Stocktake} Security Group", "You do not have permission to access to this screen")
+            AccessDenied($"User has Access Denied permission for {"Stocktake"} Security Group", "You do not have permission to access to this screen")
             Return
         End If
 

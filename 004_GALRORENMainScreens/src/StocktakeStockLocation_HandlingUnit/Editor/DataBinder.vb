@@ -66,7 +66,7 @@ Public Class DataBinder
 
             If Not .StocktakeStockLocationID.HasValue AndAlso Not _cfg.IsInitialised Then
                 ' A new record always defaults to the handling-unit stocktake type.
-                .StocktakeTypeID = Stocktake_Type.HandlingUnit
+                .StocktakeTypeID = Common.DAL.Constants.Enums.StocktakeType.HandlingUnit
             End If
 
             If Not .StocktakeStockLocationID.HasValue AndAlso Not _cfg.IsInitialised Then

@@ -6,8 +6,8 @@ Namespace StocktakeStockLocation_HandlingUnit.Editor
 ''' </summary>
 Public Class Fields
     Implements RalnoRo.WinForms.Interfaces.IFields
-    Private ReadOnly _cfg As GALROREN.Main.Configuration
-    Sub New(configuration As GALROREN.Main.Configuration)
+    Private ReadOnly _cfg As Configuration
+    Sub New(configuration As Configuration)
         _cfg = configuration
         'Page Header
         Me.HeaderPanelTitleLabel = New RalnoRo.WinForms.Controls.Labels.Label With {.Font = StyleHelper.GetFont(14), .ForeColor = Color.White, .Caption = "Add Stock Cages to Stocktake"}
