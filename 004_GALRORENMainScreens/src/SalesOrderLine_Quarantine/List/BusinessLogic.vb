@@ -45,7 +45,7 @@ Namespace SalesOrderLine_Quarantine.List
                 If e.KeyCode = Keys.F4 Then
                     ' A zero-width expanded filter column means the panel is collapsed, so F4
                     ' highlights Expand; otherwise it highlights Collapse.
-                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(View.EXPANDED_FILTER_PANEL).Width = 0 Then
+                    If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                         _cfg.Fields.FilterPanelExpandButton.Highlight()
                     Else
                         _cfg.Fields.FilterPanelCollapseButton.Highlight()
@@ -201,7 +201,7 @@ Namespace SalesOrderLine_Quarantine.List
         'shrink the container to 0 and remove the expanded columns from the CONTENT area to expose it
         App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
         'set focus anywhere within this screen so that the ShortcutKey function works
-        _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(View.CONTENT_PANEL).Controls(0), Control), True)
+        _cfg.SelectNextControl(DirectCast(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), Control), True)
     End Sub
 
     Public Sub ExpandFilterButton_Click(ByVal sender As Object, ByVal e As EventArgs)

@@ -22,13 +22,13 @@ Namespace SalesOrderLine_Quarantine.List
             With _cfg.Fields
                 ' The count is only passed to the EXC dialog as InvalidAssetCount; the direct-save
                 ' path does not use it.
-                Return AddSalesOrder(CInt(row.Value(Fields.Grid_Columns.ConsignmentClientID)), SalesOrderType.QuarantineAdd, CInt(row.Value(Fields.Grid_Columns.QuarantineAddCount)))
+                Return AddSalesOrder(CInt(row.Value(Fields.Grid_Columns.ConsignmentClientID)), SalesOrderType.QuarantineTransferAdd, CInt(row.Value(Fields.Grid_Columns.QuarantineAddCount)))
             End With
         End Function
 
         Friend Function Grid_AddQuarantineRemoveSalesOrderButton_Click(sender As Object, row As GridRow) As Structures.ICustomMethodResult
             With _cfg.Fields
-                Return AddSalesOrder(CInt(row.Value(Fields.Grid_Columns.ConsignmentClientID)), SalesOrderType.QuarantineRemove, CInt(row.Value(Fields.Grid_Columns.QuarantineRemoveCount)))
+                Return AddSalesOrder(CInt(row.Value(Fields.Grid_Columns.ConsignmentClientID)), SalesOrderType.QuarantineTransferRemove, CInt(row.Value(Fields.Grid_Columns.QuarantineRemoveCount)))
             End With
         End Function
 
@@ -57,7 +57,7 @@ Namespace SalesOrderLine_Quarantine.List
                 End With
             Else
                 ' Create Transfer Sales Order For Quarantine for all assets
-                If MessageBoxHelper.ShowYesNo($"Are you sure you want to add a Quarantine Transfer ({If(salesOrderTypeID = SalesOrderType.QuarantineAdd, "Add", "Remove")}) Order for these Assets?") = DialogResult.No Then
+                If MessageBoxHelper.ShowYesNo($"Are you sure you want to add a Quarantine Transfer ({If(salesOrderTypeID = SalesOrderType.QuarantineTransferAdd, "Add", "Remove")}) Order for these Assets?") = DialogResult.No Then
                     Return New Structures.CustomMethodCancel
                 End If
 
