@@ -4,11 +4,12 @@ Namespace Helpers
     Public Class StyleHelper
         Private Shared ReadOnly rand As System.Random = New System.Random()
 
-        Public Shared Function GetFont(Optional fontSize As Single = 8.25!, Optional isBold As Boolean = False, Optional isItalic As Boolean = False) As Font
+        Public Shared Function GetFont(Optional fontSize As Single = 8.25!, Optional isBold As Boolean = False, Optional isItalic As Boolean = False, Optional bold As Boolean = False) As Font
             ' Starts with no style flags. Bold and italic combine with Or, so passing both gives
             ' Bold Or Italic.
             Dim selectedStyle As FontStyle = CType(0, FontStyle)
-            If isBold Then _
+            ' Some screens name the bold flag bold.
+            If isBold OrElse bold Then _
                 selectedStyle = FontStyle.Bold
             If isItalic Then _
                 selectedStyle = Drawing.FontStyle.Italic Or selectedStyle

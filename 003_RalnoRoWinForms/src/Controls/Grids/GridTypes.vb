@@ -227,8 +227,9 @@ Namespace Controls.Grids
         ' The screens' argument order: name, type, caption, width, pin, permission, four flags (bound to
         ' data, data action, unique, required), max length, min and max value, security group, summary
         ' type and format, a flag, the new row's value, alignment, combo value and display members,
-        ' drop-down menu items, display and export formats, the column that enables the cell.
-        Public Sub New(columnName As String, Optional columnType As ColumnType = ColumnType.TextBox, Optional caption As String = Nothing, Optional width As Integer? = Nothing,
+        ' drop-down menu items, display and export formats, the column that enables the cell. Some
+        ' screens name the column, its kind, caption, pin and permission otherwise (name, type, heading ...).
+        Public Sub New(Optional columnName As String = Nothing, Optional columnType As ColumnType = ColumnType.TextBox, Optional caption As String = Nothing, Optional width As Integer? = Nothing,
                        Optional pinnedPosition As PinnedColumnPosition = PinnedColumnPosition.None, Optional designPermissionType As PermissionType? = Nothing,
                        Optional isDataBound As Boolean = False, Optional isDataAction As Boolean = False, Optional isUnique As Boolean = False,
                        Optional isRequired As Boolean = False, Optional maxLength As Integer? = Nothing, Optional minValue As Object = Nothing,
@@ -241,14 +242,18 @@ Namespace Controls.Grids
                        Optional formatString As String = Nothing, Optional exportFormatString As String = Nothing, Optional enableColumn As GridColumn = Nothing,
                        Optional minWidth As Object = Nothing, Optional controlPermissionsSecurityGroup As String = Nothing,
                        Optional permissionType As PermissionType? = Nothing, Optional summaryFormatString As String = Nothing, Optional defaultCellStyleFormat As String = Nothing,
-                       Optional alignment As ContentAlignment? = Nothing, Optional canChange As Object = Nothing, Optional ruleColumn As String = Nothing)
-            Me.ColumnName = columnName
-            Me.ColumnType = columnType
-            Me.Caption = caption
+                       Optional alignment As ContentAlignment? = Nothing, Optional canChange As Object = Nothing, Optional ruleColumn As String = Nothing,
+                       Optional name As String = Nothing, Optional type As ColumnType? = Nothing, Optional heading As String = Nothing,
+                       Optional pinPosition As PinnedColumnPosition? = Nothing, Optional security As PermissionType? = Nothing,
+                       Optional visible As Boolean = True, Optional lockedWhenParentLocked As Boolean = False)
+            Me.ColumnName = If(columnName, name)
+            Me.ColumnType = If(type, columnType)
+            Me.Caption = If(caption, heading)
             Me.Width = width
-            Me.PinnedPosition = pinnedPosition
+            Me.PinnedPosition = If(pinPosition, pinnedPosition)
             Me.IsRequired = isRequired
-            Me.IsDataAction = isDataAction
+            ' A button locked with its grid is a data action.
+            Me.IsDataAction = isDataAction OrElse lockedWhenParentLocked
             Me.MaxLength = maxLength
             ' Some screens give the same setting under another parameter name.
             Me.FormatString = If(formatString, defaultCellStyleFormat)
@@ -262,6 +267,7 @@ Namespace Controls.Grids
             If dropDownButtonMenuItems IsNot Nothing Then Me.DropDownButtonMenuItems.AddRange(dropDownButtonMenuItems)
             If minWidth IsNot Nothing Then Me.MinWidth = CInt(minWidth)
             If designPermissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = designPermissionType.Value
+            If security.HasValue Then ControlPermissionHelper.DesignPermissionType = security.Value
             If permissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = permissionType.Value
             If Not String.IsNullOrEmpty(securityGroup) Then ControlPermissionHelper.SecurityGroup = securityGroup
             If Not String.IsNullOrEmpty(controlPermissionsSecurityGroup) Then ControlPermissionHelper.SecurityGroup = controlPermissionsSecurityGroup

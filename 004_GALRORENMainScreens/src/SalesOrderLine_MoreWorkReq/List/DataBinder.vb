@@ -281,7 +281,7 @@ Public Class DataBinder
       If Not FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM.Success Then
          Throw New ScreenDataException(FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM, False, False)
       End If
-      FLD.ReturnReasonIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM.Data, ReturnReason.Fields.RETURNREASONID, ReturnReason.Fields.RETURNREASONNAME)
+      FLD.ReturnReasonIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ReturnReasonID_CACHEITEM.Data, DAL.Silos.ReturnReason.Fields.RETURNREASONID, DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)
 
       FILTER_PANEL_DATA.ManufacturerID_CACHEITEM = APSV.DataLayer.Manufacturer.Get()
       If Not FILTER_PANEL_DATA.ManufacturerID_CACHEITEM.Success Then
