@@ -1,7 +1,8 @@
 ' Stand-in for Telerik Reporting (not to be had here): lays a report out on pages. Sections become
 ' bands (one per data row for details, one per group for group headers and footers), sub-reports
 ' are laid out inline, items that grow push the items below them down, and bands are cut into
-' pages between the page header and footer. The result is a list of plain drawing primitives that
+' pages between the page header and footer (continuous paper, and the Excel sheet: one page as
+' long as its content). The result is a list of plain drawing primitives that
 ' the PDF, Office and screen outputs draw.
 Imports System.Drawing
 Imports System.Globalization
@@ -16,6 +17,8 @@ Namespace Telerik.Reporting.Processing
         Line
         Image
         Polygon
+        ''' <summary>A text box as one table cell (Excel): its whole text and its value; not drawn.</summary>
+        Cell
     End Enum
 
     Friend Class FontSpec
@@ -39,6 +42,8 @@ Namespace Telerik.Reporting.Processing
         Public Dashed As Boolean
         Public Image As Image
         Public Points As PointF()
+        Public Value As Object
+        Public Format As String
 
         Public Function Moved(dx As Double, dy As Double) As Prim
             Dim p = CType(MemberwiseClone(), Prim)
@@ -78,8 +83,9 @@ Namespace Telerik.Reporting.Processing
 
 #Region "Pages"
 
-        Public Function LayOut(report As Report) As List(Of LaidOutPage)
+        Public Function LayOut(report As Report, Optional continuous As Boolean = False) As List(Of LaidOutPage)
             Dim ps = report.PageSettings
+            continuous = continuous OrElse ps.ContinuousPaper
             Dim pageW, pageH As Double
             If ps.PaperSize IsNot Nothing AndAlso ps.PaperKind = Printing.PaperKind.Custom Then
                 pageW = ps.PaperSize.Width.Points : pageH = ps.PaperSize.Height.Points
@@ -101,12 +107,16 @@ Namespace Telerik.Reporting.Processing
 
             ' Cut the bands into pages.
             Dim bands = LayOutBody(report, reportWidth)
+            If continuous Then
+                bodyHeight = bands.Sum(Function(b) b.Height)
+                pageH = top + headerHeight + bodyHeight + footerHeight + ps.Margins.Bottom.Points
+            End If
             Dim pages As New List(Of List(Of Tuple(Of Band, Double)))
             Dim current As New List(Of Tuple(Of Band, Double))
             Dim y As Double = 0
             Dim breakPending = False
             For Each band In bands
-                If current.Count > 0 AndAlso (breakPending OrElse band.PageBreakBefore OrElse y + band.Height > bodyHeight + 0.01) Then
+                If current.Count > 0 AndAlso Not continuous AndAlso (breakPending OrElse band.PageBreakBefore OrElse y + band.Height > bodyHeight + 0.01) Then
                     pages.Add(current)
                     current = New List(Of Tuple(Of Band, Double))
                     y = 0
@@ -350,9 +360,11 @@ Namespace Telerik.Reporting.Processing
             If TypeOf item Is TextBox OrElse TypeOf item Is HtmlTextBox Then
                 Dim text As String
                 Dim canGrow As Boolean
+                Dim value As Object = Nothing
                 If TypeOf item Is TextBox Then
                     Dim tb = CType(item, TextBox)
-                    text = FormatValue(ExpressionEvaluator.Resolve(tb.Value, ctx), tb.Format)
+                    value = ExpressionEvaluator.Resolve(tb.Value, ctx)
+                    text = FormatValue(value, tb.Format)
                     canGrow = tb.CanGrow
                 Else
                     Dim hb = CType(item, HtmlTextBox)
@@ -362,11 +374,16 @@ Namespace Telerik.Reporting.Processing
                 Dim font = FontOf(style)
                 Dim padL = style.Padding.Left.Points, padR = style.Padding.Right.Points
                 Dim padT = style.Padding.Top.Points, padB = style.Padding.Bottom.Points
-                Dim lines = Wrap(text, font, Math.Max(1, w - padL - padR))
+                ' A box draws nothing outside its width: a zero-width box shows no text.
+                Dim lines = If(w - padL - padR > 0, Wrap(text, font, w - padL - padR), New List(Of String))
                 Dim lineH = _measurer.LineHeight(font)
                 Dim needed = lines.Count * lineH + padT + padB
                 If canGrow AndAlso needed > h Then h = needed
                 AddBox(prims, x, y, w, h, style)
+                If lines.Count > 0 Then
+                    prims.Add(New Prim With {.Kind = PrimKind.Cell, .X = x, .Y = y, .W = w, .H = h, .Text = text, .Font = font,
+                              .Value = value, .Format = TryCast(item, TextBox)?.Format})
+                End If
                 Dim textTop = y + padT
                 Dim free = h - padT - padB - lines.Count * lineH
                 If free > 0 AndAlso style.VerticalAlign = VerticalAlign.Middle Then textTop += free / 2

@@ -1,6 +1,6 @@
 ' Stand-in for Telerik Reporting (not to be had here): writes laid-out pages as a plain Word
-' (DOCX) or Excel (XLSX) file. Text on one line of a page becomes one paragraph (tab-separated) or
-' one worksheet row (a cell per text box).
+' (DOCX) file, text on one line of a page as one paragraph (tab-separated), or as an Excel (XLSX)
+' sheet through EPPlus, a row per line of text boxes and a cell per text box.
 Imports System.IO.Compression
 Imports System.Security
 
@@ -62,35 +62,70 @@ Namespace Telerik.Reporting.Processing
                 {"word/document.xml", Xml & "<w:document xmlns:w=""http://schemas.openxmlformats.org/wordprocessingml/2006/main""><w:body>" & body.ToString() & "</w:body></w:document>"}})
         End Function
 
+        ''' <summary>
+        ''' One worksheet: a row per line of text boxes that share their top, a cell per text box
+        ''' (its whole text), a column per left edge, so header cells stand above their values.
+        ''' Numbers and dates keep their type, with the text box's format as the number format.
+        ''' </summary>
         Public Shared Function WriteXlsx(pages As List(Of LaidOutPage)) As Byte()
-            Dim rows As New Text.StringBuilder
-            Dim r = 0
-            For Each line In Lines(pages)
-                r += 1
-                rows.Append($"<row r=""{r}"">")
-                For c = 0 To line.Count - 1
-                    rows.Append($"<c r=""{ColumnName(c)}{r}"" t=""inlineStr""><is><t xml:space=""preserve"">{SecurityElement.Escape(line(c))}</t></is></c>")
-                Next
-                rows.Append("</row>")
+            Dim cells As New List(Of Prim)
+            Dim top As Double = 0
+            For Each page In pages
+                cells.AddRange(page.Prims.Where(Function(p) p.Kind = PrimKind.Cell).Select(Function(p) p.Moved(0, top)))
+                top += page.Height
             Next
-            Return Zip(New Dictionary(Of String, String) From {
-                {"[Content_Types].xml", Xml & "<Types xmlns=""http://schemas.openxmlformats.org/package/2006/content-types""><Default Extension=""rels"" ContentType=""application/vnd.openxmlformats-package.relationships+xml""/><Default Extension=""xml"" ContentType=""application/xml""/><Override PartName=""/xl/workbook.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml""/><Override PartName=""/xl/worksheets/sheet1.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml""/></Types>"},
-                {"_rels/.rels", Xml & "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument"" Target=""xl/workbook.xml""/></Relationships>"},
-                {"xl/workbook.xml", Xml & "<workbook xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""Report"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>"},
-                {"xl/_rels/workbook.xml.rels", Xml & "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>"},
-                {"xl/worksheets/sheet1.xml", Xml & "<worksheet xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main""><sheetData>" & rows.ToString() & "</sheetData></worksheet>"}})
+            Dim lefts = cells.Select(Function(p) Math.Round(p.X)).Distinct().OrderBy(Function(x) x).ToList()
+            Using package As New OfficeOpenXml.ExcelPackage
+                Dim sheet = package.Workbook.Worksheets.Add("Report")
+                Dim r = 0
+                Dim rowY As Double = Double.MinValue
+                For Each cell In cells.OrderBy(Function(p) p.Y).ThenBy(Function(p) p.X)
+                    If cell.Y - rowY >= 1 Then
+                        r += 1
+                        rowY = cell.Y
+                    End If
+                    Dim c = lefts.IndexOf(Math.Round(cell.X)) + 1
+                    Dim target = sheet.Cells(r, c)
+                    If target.Value IsNot Nothing Then
+                        target.Value = target.Text & " " & cell.Text
+                    Else
+                        SetValue(target, cell)
+                    End If
+                    target.Style.Font.Bold = cell.Font.Bold
+                    If cell.Text.Contains(vbLf) Then target.Style.WrapText = True
+                    sheet.Column(c).Width = Math.Max(sheet.Column(c).Width, Math.Min(100, cell.W / 5.25))
+                Next
+                Return package.GetAsByteArray()
+            End Using
         End Function
 
-        Private Shared Function ColumnName(index As Integer) As String
-            Dim name = ""
-            index += 1
-            While index > 0
-                Dim m = (index - 1) Mod 26
-                name = ChrW(65 + m) & name
-                index = (index - m - 1) \ 26
-            End While
-            Return name
-        End Function
+        ''' <summary>A number or date as itself where the box shows it alone ("{0}" or "{0:spec}"), else the text.</summary>
+        Private Shared Sub SetValue(target As OfficeOpenXml.ExcelRange, cell As Prim)
+            Dim spec = Text.RegularExpressions.Regex.Match(If(cell.Format, "{0}"), "^\{0(?::([^}]*))?\}$")
+            Dim v = cell.Value
+            Dim isNumber = TypeOf v Is Integer OrElse TypeOf v Is Long OrElse TypeOf v Is Short OrElse TypeOf v Is Byte OrElse
+                           TypeOf v Is Decimal OrElse TypeOf v Is Double OrElse TypeOf v Is Single
+            If Not spec.Success OrElse Not (isNumber OrElse TypeOf v Is DateTime) Then
+                target.Value = cell.Text
+                Return
+            End If
+            target.Value = v
+            Dim f = spec.Groups(1).Value
+            If TypeOf v Is DateTime Then
+                target.Style.Numberformat.Format = If(f = "", If(CDate(v).TimeOfDay = TimeSpan.Zero, "dd/mm/yyyy", "dd/mm/yyyy hh:mm"), f.ToLowerInvariant().Replace("tt", "AM/PM"))
+                Return
+            End If
+            Dim standard = Text.RegularExpressions.Regex.Match(f, "^([NnFfCc])(\d*)$")
+            If standard.Success Then
+                Dim kind = standard.Groups(1).Value.ToUpperInvariant()
+                Dim decimals = If(standard.Groups(2).Value = "", 2, CInt(standard.Groups(2).Value))
+                Dim whole = If(kind = "F", "0", If(kind = "C", Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencySymbol, "") & "#,##0")
+                target.Style.Numberformat.Format = whole & If(decimals > 0, "." & New String("0"c, decimals), "")
+            ElseIf f <> "" AndAlso Not f.Any(AddressOf Char.IsLetter) Then
+                target.Style.Numberformat.Format = f
+            End If
+        End Sub
+
     End Class
 
 End Namespace

@@ -38,8 +38,8 @@ Namespace Telerik.Reporting.Processing
             Return report
         End Function
 
-        Friend Shared Function LayOut(report As Report, output As PdfOutput) As List(Of LaidOutPage)
-            Return New ReportLayout(output).LayOut(report)
+        Friend Shared Function LayOut(report As Report, output As PdfOutput, Optional continuous As Boolean = False) As List(Of LaidOutPage)
+            Return New ReportLayout(output).LayOut(report, continuous)
         End Function
 
         ''' <summary>Renders to "PDF", "DOCX" or "XLSX"; deviceInfo is not used.</summary>
@@ -47,7 +47,8 @@ Namespace Telerik.Reporting.Processing
             Try
                 Dim report = ReportOf(reportSource)
                 Dim pdf As New PdfOutput
-                Dim pages = LayOut(report, pdf)
+                ' Excel is one sheet: the report laid out as one page as long as its content.
+                Dim pages = LayOut(report, pdf, String.Equals(format, "XLSX", StringComparison.OrdinalIgnoreCase))
                 Select Case format?.ToUpperInvariant()
                     Case "PDF"
                         Return New RenderingResult(pdf.Write(pages, report.DocumentName), "application/pdf", "pdf", report.DocumentName)
