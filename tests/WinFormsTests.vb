@@ -58,6 +58,30 @@ Public Class WinFormsTests
     End Sub
 
     <Fact>
+    Public Sub DesignedHiddenGridShowsOnceItsRowsLoadAndADesignedFilterTakesInput()
+        ' A screen's grid is made hidden until its DataBinder has loaded the rows.
+        Dim grid As New RalnoRo.WinForms.Controls.Grids.Grid("Grid", GetType(WinFormsTests), Nothing, PermissionType.Hidden)
+        Assert.False(grid.Visible)
+        grid.ControlPermissions.RuntimePermissionType = PermissionType.Enabled
+        Assert.True(grid.Visible)
+        Assert.Equal(PermissionType.FullAccess, grid.ControlPermissions.CurrentPermissionType)
+
+        ' A required filter designed under any name can be used; the super filter still locks it.
+        Dim filter As New RalnoRo.WinForms.Controls.ComboBoxes.ComboBox With {.IsRequired = True, .IsFilter = True}
+        filter.ControlPermissions.DesignPermissionType = PermissionType.Hidden
+        filter.ControlPermissions.ApplyPermissionType()
+        Assert.Equal(PermissionType.FullAccess, filter.ControlPermissions.CurrentPermissionType)
+        filter.ControlPermissions.SuperFilterLockPermissionType = PermissionType.ReadOnly
+        Assert.Equal(PermissionType.ReadOnly, filter.ControlPermissions.CurrentPermissionType)
+
+        ' Other controls keep their design: a read-only display box stays read-only.
+        Dim display As New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox
+        display.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
+        display.ControlPermissions.RuntimePermissionType = PermissionType.Enabled
+        Assert.Equal(PermissionType.ReadOnly, display.ControlPermissions.CurrentPermissionType)
+    End Sub
+
+    <Fact>
     Public Sub Configuration_KeepsFirstAbortReasonUntilCleared()
         Dim configuration As New TestConfiguration
         configuration.SetAbortAndClose(New InvalidOperationException("first"), Nothing, "id=1", "Could not load")

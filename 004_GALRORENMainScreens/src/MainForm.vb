@@ -160,6 +160,9 @@ Public Class MainForm
             Return False
         End If
         APSV.AppInstance = CType(config.Data.Rows(0).Field(Of Integer)(Common.DAL.Silos.Config.Fields.APPINSTANCEID), Enums.DBAppInstance)
+        ' The screens' header and filter panels take the app instance's colour (an HTML colour).
+        Dim applicationColor = config.Data.Rows(0).Field(Of String)(Common.DAL.Silos.Config.Fields.APPLICATIONCOLOR)
+        If Not String.IsNullOrEmpty(applicationColor) Then MAINFORMSV.ApplicationColor = ColorTranslator.FromHtml(applicationColor)
 
         If Not IsVersionValid(config.Data.Rows(0).Field(Of String)(Common.DAL.Silos.Config.Fields.DOWNLOADURL)) Then Return False
 

@@ -40,7 +40,26 @@ Namespace Base
         ''' <summary>Counts the tab filter events in progress.</summary>
         Public ReadOnly Property TabFilterEventTally As New EventTallyHelper
 
-        Protected _fields As IFields
+        Private _screenFields As IFields
+
+        ''' <summary>
+        ''' The screen's Fields (the class Fields beside its Configuration, built with it), made the
+        ''' first time a part asks for them, so a screen may read them before it builds its parts.
+        ''' </summary>
+        Protected Property _fields As IFields
+            Get
+                If _screenFields Is Nothing Then
+                    Dim fieldsType = [GetType]().Assembly.GetType([GetType]().Namespace & ".Fields")
+                    If fieldsType IsNot Nothing AndAlso fieldsType.GetConstructor({[GetType]()}) IsNot Nothing Then
+                        _screenFields = CType(Activator.CreateInstance(fieldsType, Me), IFields)
+                    End If
+                End If
+                Return _screenFields
+            End Get
+            Set(value As IFields)
+                _screenFields = value
+            End Set
+        End Property
 
         Public ReadOnly Property Fields As IFields
             Get

@@ -30,7 +30,9 @@ Public Class ControlPermissionHelper
       Dim permissionTypes As New List(Of Integer)
       permissionTypes.Add(Me.ModalPermissionType)
       permissionTypes.Add(Me.RuntimePermissionType)
-      permissionTypes.Add(Me.DesignPermissionType)
+      ' A filter is designed to take the user's input: the screens' design names for it (Hidden,
+      ' Read ...) restrict only other controls; its other layers still lock or deny it.
+      If Not control.IsFilter Then permissionTypes.Add(Me.DesignPermissionType)
       permissionTypes.Add(Me.SecurityPermissionType)
       permissionTypes.Add(Me.AppInstancePermissionType)
       permissionTypes.Add(Me.StatePermissionType)

@@ -39,7 +39,9 @@ Namespace Controls.Grids
             Me.IsInsertable = isInsertable
             Controls.Add(TelerikGrid)
             Dock = DockStyle.Fill
-            If designPermissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = designPermissionType.Value
+            ' The screens' permission argument is the grid's state before its rows load: the runtime
+            ' layer, which their DataBinders set again (Enabled, ReadOnly ...) once the rows are in.
+            If designPermissionType.HasValue Then ControlPermissionHelper.RuntimePermissionType = designPermissionType.Value
             If Not String.IsNullOrEmpty(securityGroup) Then ControlPermissionHelper.SecurityGroup = securityGroup
             AddHandler TelerikGrid.CellValueChanged, AddressOf TelerikGrid_CellValueChanged
             AddHandler TelerikGrid.CommandCellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent ButtonClick(Me, e.ColumnName, New GridRow(Me, e.RowIndex))
