@@ -246,7 +246,8 @@ Public Class MainForm
 
     ''' <summary>
     ''' A menu item is named Folder_Kind after its screen, GALROREN.Main.Screens.Folder.Kind. The
-    ''' folder may hold underscores itself, so the kind is what follows the last one. Editors open
+    ''' folder may hold underscores itself, so the kind is what follows the last one. A screen opens
+    ''' as its configuration's code shows it (its DialogForm or its ScreenWindow); else editors open
     ''' as dialogs, the other kinds in the screen dock.
     ''' </summary>
     Private Sub OpenMenuScreen(menuItem As String)
@@ -262,12 +263,35 @@ Public Class MainForm
         Dim spawnParametersType As Type = GetType(MainForm).Assembly.GetType($"{screenNamespace}.SpawnParameters")
         Dim spawnParameters As RalnoRo.WinForms.Interfaces.ISpawnParameters = If(spawnParametersType Is Nothing, Nothing, CType(Activator.CreateInstance(spawnParametersType), RalnoRo.WinForms.Interfaces.ISpawnParameters))
 
-        If menuItem.EndsWith("_Editor") Then
+        If If(ShownAsDialog(configurationType), menuItem.EndsWith("_Editor")) Then
             OpenDialog(configurationType, spawnParameters)
         Else
             OpenScreen(configurationType, spawnParameters, True)
         End If
     End Sub
+
+    ''' <summary>
+    ''' How the screen's own configuration code shows it: True when it works on its DialogForm only,
+    ''' False on its ScreenWindow (a dock tab) only, Nothing when it names neither or both.
+    ''' </summary>
+    Private Shared Function ShownAsDialog(configurationType As Type) As Boolean?
+        Dim called As New HashSet(Of String)
+        For Each method In configurationType.GetMethods(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+            Dim il = method.GetMethodBody()?.GetILAsByteArray()
+            If il Is Nothing Then Continue For
+            ' call and callvirt take the called method's metadata token
+            For i = 0 To il.Length - 5
+                If il(i) <> &H28 AndAlso il(i) <> &H6F Then Continue For
+                Try
+                    called.Add(configurationType.Module.ResolveMethod(BitConverter.ToInt32(il, i + 1)).Name)
+                Catch ex As Exception
+                End Try
+            Next
+        Next
+        Dim isDialog = called.Contains("get_DialogForm"), isWindow = called.Contains("get_ScreenWindow")
+        If isDialog = isWindow Then Return Nothing
+        Return isDialog
+    End Function
 
     ''' <summary>
     ''' Asks for the current and a new password and has the security web service change it.
