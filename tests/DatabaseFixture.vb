@@ -40,7 +40,7 @@ Public Class DatabaseFixture
     _security = Start(FindExe(root, "SecurityWebService"), $"--port {securityPort} --pg-port {pgPort}")
     SecurityWebServiceURL = $"http://127.0.0.1:{securityPort}/"
     WaitForPort(Port)
-    WaitForPort(securityPort)
+    WaitForAnswer(SecurityWebServiceURL)
   End Sub
 
   Private Shared Function Start(exe As String, args As String) As Process
@@ -96,6 +96,23 @@ Public Class DatabaseFixture
       End Try
     Next
     Throw New TimeoutException($"nothing listens on port {port}")
+  End Sub
+
+  ''' <summary>Waits for the web service's first HTTP answer (any status), not only its port.</summary>
+  Private Shared Sub WaitForAnswer(url As String)
+    For i = 1 To 200
+      Try
+        Using CType(WebRequest.Create(url), HttpWebRequest).GetResponse()
+          Return
+        End Using
+      Catch ex As WebException When ex.Response IsNot Nothing
+        ex.Response.Dispose()
+        Return
+      Catch ex As WebException
+        Threading.Thread.Sleep(100)
+      End Try
+    Next
+    Throw New TimeoutException($"no answer from {url}")
   End Sub
 
   Private Shared Sub Run(exe As String, args As String)

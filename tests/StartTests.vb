@@ -1,4 +1,4 @@
-' The program's start (004 MainForm): before the main window shows, it opens the login dialog; the
+' The program's start (004 MainForm, as My.Forms.MainForm): before the main window shows, it opens the login dialog; the
 ' test fills and presses the dialog's own fields and button, against the database and the stand-ins of
 ' DatabaseFixture; then a menu item opens its screen in the dock. The window runs its own message loop
 ' on a thread of its own (under Xvfb); the test waits on it with bounded waits.
@@ -32,7 +32,7 @@ Public Class StartTests
     ' Show runs OnLoad, which logs in and builds the menus before it returns.
     Dim ui As New Thread(Sub()
                            Try
-                             form = New GALROREN.Main.Screens.MainForm()
+                             form = ProgramMainForm()
                              form.Show()
                            Catch ex As Exception
                              loadError = ex
@@ -73,6 +73,7 @@ Public Class StartTests
       LogIn(dialog, fields, DatabaseFixture.Password)
       WaitUntil(Function() loaded.IsSet, "the main window to load")
       Assert.Null(loadError)
+      Assert.Same(form, App.MainForm)
       Dim items = OnUI(form, Function() MenuItemNames(form.TopMenu))
       Assert.Equal(DatabaseFixture.User, WFSV.CurrentUser.UserName)
       Assert.Contains("Asset_List", items)
@@ -135,6 +136,16 @@ Public Class StartTests
       ui.Join(TimeSpan.FromSeconds(10))
     End Try
   End Sub
+
+  ''' <summary>
+  ''' The window the program starts with and its screens call: My.Forms.MainForm of the program
+  ''' (its My.MyProject is Friend), made on the calling (UI) thread as the program makes it.
+  ''' </summary>
+  Private Shared Function ProgramMainForm() As GALROREN.Main.Screens.MainForm
+    Dim flags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+    Dim forms = GetType(GALROREN.Main.Screens.MainForm).Assembly.GetType("GALROREN.Main.Screens.My.MyProject").GetProperty("Forms", flags).GetValue(Nothing)
+    Return CType(forms.GetType().GetProperty("MainForm").GetValue(forms), GALROREN.Main.Screens.MainForm)
+  End Function
 
   Private Shared Sub LogIn(dialog As Form, fields As GALROREN.Main.Screens.Login_Instance.Editor.Fields, password As String)
     OnUI(dialog, Function()

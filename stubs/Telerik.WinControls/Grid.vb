@@ -575,12 +575,13 @@ Namespace Telerik.WinControls.UI
             End Set
         End Property
 
+        ' Control's own constructor sets Text before CheckControl is made.
         Public Overrides Property Text As String
             Get
-                Return CheckControl.Text
+                Return If(CheckControl?.Text, MyBase.Text)
             End Get
             Set(value As String)
-                CheckControl.Text = value
+                If CheckControl Is Nothing Then MyBase.Text = value Else CheckControl.Text = value
             End Set
         End Property
 
