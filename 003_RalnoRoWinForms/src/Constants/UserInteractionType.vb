@@ -12,6 +12,8 @@ Namespace Constants
         Cancel
         ' Other kinds the screens tell apart (each its own value).
         ControlValueChange
+        Standard
+        ExtendedWithEsc
         GridRowValueChange
         FileListBox
         Both
