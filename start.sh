@@ -1,15 +1,16 @@
 #!/usr/bin/env bash
 # Starts the program with the stand-ins it needs: builds everything, builds and starts the database
-# (database/setup.sh), the SQL Server stand-in and the security web service stand-in on loopback,
+# (database/setup.sh), the SQL Server stand-in and the security and conveyor web service stand-ins on loopback,
 # points the app instance at them, then runs the program (under Xvfb where there is no display).
 set -euo pipefail
 cd "$(dirname "$0")"
-PGPORT="${GALROREN_PGPORT:-54320}" SQLPORT="${GALROREN_SQLPORT:-14330}" SECPORT="${GALROREN_SECURITY_PORT:-54380}"
+PGPORT="${GALROREN_PGPORT:-54320}" SQLPORT="${GALROREN_SQLPORT:-14330}" SECPORT="${GALROREN_SECURITY_PORT:-54380}" CONVPORT="${GALROREN_CONVEYOR_PORT:-54390}"
 dotnet build GALROREN.slnx -nologo -v q >/dev/null
-database/setup.sh --port "$PGPORT" --security-port "$SECPORT"
+database/setup.sh --port "$PGPORT" --security-port "$SECPORT" --conveyor-port "$CONVPORT"
 mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe --port "$SQLPORT" --pg-port "$PGPORT" & sql=$!
 mono stubs/SecurityWebService/bin/Debug/net48/SecurityWebService.exe --port "$SECPORT" --pg-port "$PGPORT" & sec=$!
-trap 'kill $sql $sec 2>/dev/null' EXIT
+mono stubs/ConveyorWebService/bin/Debug/net48/ConveyorWebService.exe --port "$CONVPORT" --pg-port "$PGPORT" & conv=$!
+trap 'kill $sql $sec $conv 2>/dev/null' EXIT
 export LANG=en_GB.UTF-8 MONO_IOMAP=all GALROREN_DBSERVER="127.0.0.1,$SQLPORT" GALROREN_SECURITYWEBSERVICEURL="http://127.0.0.1:$SECPORT/"
 if [ -n "${DISPLAY:-}" ]; then x=""; else x="xvfb-run -a -s '-screen 0 1600x1000x24'"; fi
 eval $x mono 004_GALRORENMainScreens/src/bin/Debug/net48/GALROREN.Main.Screens.exe

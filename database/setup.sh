@@ -5,6 +5,7 @@
 #
 #   database/setup.sh [--datadir DIR] [--port PORT] [--database NAME] [--user NAME] [--password PW]
 #                     [--security-host HOST] [--security-port PORT] [--service-password PW]
+#                     [--conveyor-host HOST] [--conveyor-port PORT]
 #                     [--smtp-host HOST] [--smtp-port PORT] [--blob-url URL] [--blob-account NAME] [--blob-key KEY]
 #                     [--blob-container NAME] [--reset] [--stop]
 #
@@ -20,6 +21,9 @@
 #                       GALROREN_SECURITY_PORT, default 127.0.0.1 / 54380); kept in Config and RemoteServer 3
 #   --service-password  password of galroren_securityservice, the stand-in's own login
 #                       (GALROREN_SERVICE_PASSWORD, default SecurityService#1)
+#   --conveyor-host, --conveyor-port
+#                       where the conveyor web service stand-in listens (GALROREN_CONVEYOR_HOST /
+#                       GALROREN_CONVEYOR_PORT, default 127.0.0.1 / 54390); kept in RemoteServer 6
 #   --smtp-host, --smtp-port
 #                       the SMTP server the e-mails go to (GALROREN_SMTP_HOST / GALROREN_SMTP_PORT, default
 #                       127.0.0.1 / 54325, e.g. python3 -m aiosmtpd); kept in RemoteServer 1, 9, 10 and 13
@@ -42,6 +46,8 @@ APP_PASSWORD="${GALROREN_PASSWORD:-Galroren#2024}"
 SECURITY_HOST="${GALROREN_SECURITY_HOST:-127.0.0.1}"
 SECURITY_PORT="${GALROREN_SECURITY_PORT:-54380}"
 SERVICE_PASSWORD="${GALROREN_SERVICE_PASSWORD:-SecurityService#1}"
+CONVEYOR_HOST="${GALROREN_CONVEYOR_HOST:-127.0.0.1}"
+CONVEYOR_PORT="${GALROREN_CONVEYOR_PORT:-54390}"
 SMTP_HOST="${GALROREN_SMTP_HOST:-127.0.0.1}"
 SMTP_PORT="${GALROREN_SMTP_PORT:-54325}"
 BLOB_URL="${GALROREN_BLOB_URL:-http://127.0.0.1:10000/devstoreaccount1}"
@@ -61,6 +67,8 @@ while [ $# -gt 0 ]; do
         --security-host) SECURITY_HOST="$2"; shift 2 ;;
         --security-port) SECURITY_PORT="$2"; shift 2 ;;
         --service-password) SERVICE_PASSWORD="$2"; shift 2 ;;
+        --conveyor-host) CONVEYOR_HOST="$2"; shift 2 ;;
+        --conveyor-port) CONVEYOR_PORT="$2"; shift 2 ;;
         --smtp-host) SMTP_HOST="$2"; shift 2 ;;
         --smtp-port) SMTP_PORT="$2"; shift 2 ;;
         --blob-url) BLOB_URL="$2"; shift 2 ;;
@@ -69,7 +77,7 @@ while [ $# -gt 0 ]; do
         --blob-container) BLOB_CONTAINER="$2"; shift 2 ;;
         --reset) RESET=1; shift ;;
         --stop) STOP=1; shift ;;
-        -h|--help) sed -n '2,33p' "$0"; exit 0 ;;
+        -h|--help) sed -n '2,37p' "$0"; exit 0 ;;
         *) echo "setup.sh: unknown option $1" >&2; exit 2 ;;
     esac
 done
@@ -176,6 +184,7 @@ SQL_FILES=()
 for f in "$HERE"/sql/*.sql; do SQL_FILES+=(-f "$f"); done
 psql_su -d "$DATABASE" -1 -v app_user="$APP_USER" -v app_display_name="Administrator" \
         -v security_host="$SECURITY_HOST" -v security_port="$SECURITY_PORT" \
+        -v conveyor_host="$CONVEYOR_HOST" -v conveyor_port="$CONVEYOR_PORT" \
         -v smtp_host="$SMTP_HOST" -v smtp_port="$SMTP_PORT" -v blob_url="$BLOB_URL" \
         -v blob_account="$BLOB_ACCOUNT" -v blob_key="$BLOB_KEY" -v blob_container="$BLOB_CONTAINER" \
         -c "SET client_min_messages = warning" -c "SET ROLE galroren_dbo" "${SQL_FILES[@]}" \

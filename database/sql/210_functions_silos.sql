@@ -832,14 +832,6 @@ RETURNS SETOF dbo."usp_getassetcheckin_byuniqueidentifier_row" LANGUAGE sql STAB
     ORDER BY t."assetcheckinid"
 $$;
 
--- Silos/AssetCheckIn_Complete
-CREATE FUNCTION dbo."usp_processassetcheckin_complete"(INOUT "assetcheckinid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetCheckIn_Complete', "usp_processassetcheckin_complete"."assetcheckinid", '@AssetCheckinID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/AssetCheckIn_List
 CREATE TYPE dbo."usp_getassetcheckin_list_row" AS ("addeddatetime" timestamp, "assetcheckinid" integer, "assetmodelid" integer, "assetserialno" text, "assettypename" text, "badge" text, "badgeclientid" integer, "deliverypalletstocklocationname" text, "label" text, "labelclientid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "uniqueidentifier" text, "assettypeid" integer, "trafficlightid" integer, "isnotsuccess" boolean, "assetmodel" text, "manufacturer" text, "shorterrormessage" text, "shortwarningmessage" text, "salesorderid" integer, "laneno" text, "conveyorstatusname" text, "filterconveyorstatusid" integer, "hasattachedasset" boolean);
 CREATE FUNCTION dbo."usp_getassetcheckin_list"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "filterconveyorstatusid" integer DEFAULT NULL)
@@ -4049,42 +4041,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_AzureLevelElevatedDateTime', NULL, NULL);
 END $$;
 
--- Silos/Config_ConveyorMode
-CREATE TYPE dbo."usp_getconfig_conveyormode_row" AS ("conveyormodeid" integer, "ischeckin" boolean, "ispostcheckinresort" boolean, "configid" integer, "deliverypalletstocklocationname" text, "postcheckinstockcagestocklocationname" text, "conveyorlanecount" integer, "conveyorlaneownerclientcount" integer, "conveyormodename" text, "dispatchpickdispatchorderid" integer, "dispatchpickstockcagestocklocationid" integer, "isdispatchpick" boolean, "isstocktakeresort" boolean, "stocktakeresortstocktakeid" integer, "dispatchpickstockcagestocklocationname" text, "postcheckinresortstocktakeid" integer, "postcheckinresortstocktakeref" text, "stocktakeresortstocktakeref" text, "postcheckinstocktakestocklocationid" integer, "stocktakeresortstocktakestocklocationid" integer, "stocktakeresortstockcagestocklocationname" text, "dispatchpalletresortdispatchpalletname" text, "dispatchpalletresortstocktakeid" integer, "dispatchpalletresortstocktakeref" text, "dispatchpalletresortstocktakestocklocationid" integer, "isdispatchpalletresort" boolean, "isthn" boolean);
-CREATE FUNCTION dbo."usp_getconfig_conveyormode"("configid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getconfig_conveyormode_row" LANGUAGE sql STABLE AS $$
-    SELECT t."conveyormodeid",
-           t."ischeckin",
-           t."ispostcheckinresort",
-           t."configid",
-           t."deliverypalletstocklocationname",
-           t."postcheckinstockcagestocklocationname",
-           t."conveyorlanecount",
-           t."conveyorlaneownerclientcount",
-           t."conveyormodename",
-           t."dispatchpickdispatchorderid",
-           t."dispatchpickstockcagestocklocationid",
-           t."isdispatchpick",
-           t."isstocktakeresort",
-           t."stocktakeresortstocktakeid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpickstockcagestocklocationid"),
-           t."postcheckinresortstocktakeid",
-           t."postcheckinresortstocktakeref",
-           t."stocktakeresortstocktakeref",
-           t."postcheckinstocktakestocklocationid",
-           t."stocktakeresortstocktakestocklocationid",
-           t."stocktakeresortstockcagestocklocationname",
-           t."dispatchpalletresortdispatchpalletname",
-           t."dispatchpalletresortstocktakeid",
-           t."dispatchpalletresortstocktakeref",
-           t."dispatchpalletresortstocktakestocklocationid",
-           t."isdispatchpalletresort",
-           t."isthn"
-    FROM dbo."config" t
-    WHERE ($1 IS NULL OR t."configid" = $1)
-    ORDER BY t."configid"
-$$;
-
 -- Silos/Config_ConveyorModeID
 CREATE FUNCTION dbo."usp_processconfig_conveyormodeid"("conveyormodeid" integer DEFAULT NULL, "deliverypalletstocklocationname" text DEFAULT NULL, INOUT "configid" integer DEFAULT NULL, "dispatchpickdispatchorderid" integer DEFAULT NULL, "dispatchpickstockcagestocklocationid" integer DEFAULT NULL, "stocktakeresortstocktakestocklocationid" integer DEFAULT NULL, "postcheckinstocktakestocklocationid" integer DEFAULT NULL, "dispatchpalletresortstocktakestocklocationid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -4100,28 +4056,6 @@ BEGIN
     END IF;
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConfig_ConveyorModeID', "usp_processconfig_conveyormodeid"."configid", '@ConveyorModeID=' || coalesce($1::text, 'NULL') || ', ' || '@DeliveryPalletStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@ConfigID=' || coalesce($3::text, 'NULL') || ', ' || '@DispatchPickDispatchOrderID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchPickStockCageStockLocationID=' || coalesce($5::text, 'NULL') || ', ' || '@StocktakeReSortStocktakeStockLocationID=' || coalesce($6::text, 'NULL') || ', ' || '@PostCheckInStocktakeStockLocationID=' || coalesce($7::text, 'NULL') || ', ' || '@DispatchPalletReSortStocktakeStockLocationID=' || coalesce($8::text, 'NULL'));
 END $$;
-
--- Silos/Config_ConveyorWebDetails
-CREATE TYPE dbo."usp_getconfig_conveyorwebdetails_row" AS ("configid" integer, "stocktakefullname" text, "stocktakeid" integer, "stocktakestocklocationid" integer, "stocklocationname" text, "conveyormodename" text, "dispatchpickstockcagestocklocationid" integer, "dispatchpickdispatchorderid" integer, "dispatchpickstockcagestocklocationname" text, "dispatchpickdispatchordernotext" text, "conveyormodeid" integer, "deliverypalletstocklocationid" integer, "deliverypalletstocklocationname" text);
-CREATE FUNCTION dbo."usp_getconfig_conveyorwebdetails"("configid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getconfig_conveyorwebdetails_row" LANGUAGE sql STABLE AS $$
-    SELECT t."configid",
-           t."stocktakefullname",
-           t."stocktakeid",
-           t."stocktakestocklocationid",
-           t."stocklocationname",
-           t."conveyormodename",
-           t."dispatchpickstockcagestocklocationid",
-           t."dispatchpickdispatchorderid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpickstockcagestocklocationid"),
-           t."dispatchpickdispatchordernotext",
-           t."conveyormodeid",
-           t."deliverypalletstocklocationid",
-           t."deliverypalletstocklocationname"
-    FROM dbo."config" t
-    WHERE ($1 IS NULL OR t."configid" = $1)
-    ORDER BY t."configid"
-$$;
 
 -- Silos/Config_Deployment
 CREATE TYPE dbo."usp_system_getconfig_deployment_row" AS ("databaseid" integer, "deploymentdatetime" timestamp, "isdeploymentinprogress" boolean, "iswebcacheexpiry" boolean, "iswebsiteoffline" boolean);
@@ -4488,14 +4422,6 @@ BEGIN
     ELSE
         UPDATE dbo."conveyorlane" AS t SET "iserror" = coalesce($2, false), "isotheroutput" = coalesce($3, false), "isotherowner" = coalesce($4, false), "isworkreqatcheckin" = coalesce($5, false), "isunknownowner" = coalesce($6, false), "isdisposal" = coalesce($7, false), "isforeignassetorunknown" = coalesce($8, false), "isquarantineorstorage" = coalesce($9, false), "istriagerefubishment" = coalesce($10, false) WHERE t."conveyorlaneid" = $1;
     END IF;
-END $$;
-
--- Silos/ConveyorLane_ByAssetSerialNo
-CREATE FUNCTION dbo."usp_processconveyorlane_byassetserialno"("assetserialno" text DEFAULT NULL, "uniqueidentifier" text DEFAULT NULL, INOUT "conveyorassetid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConveyorLane_ByAssetSerialNo', NULL, '@AssetSerialNo=' || coalesce($1::text, 'NULL') || ', ' || '@UniqueIdentifier=' || coalesce($2::text, 'NULL') || ', ' || '@ConveyorAssetID=' || coalesce($3::text, 'NULL'));
 END $$;
 
 -- Silos/ConveyorLane_List
@@ -8877,14 +8803,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_checkedinweblist_row" LANGUAGE sql STAB
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_ClearConveyor
-CREATE FUNCTION dbo."usp_processsalesorderline_clearconveyor"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearConveyor', NULL, NULL);
-END $$;
-
 -- Silos/SalesOrderLine_ClearLastForeignAssetDecisionByUID
 CREATE FUNCTION dbo."usp_processsalesorderline_clearlastforeignassetdecisionbyuid"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -8908,40 +8826,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_Commit', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
 END $$;
-
--- Silos/SalesOrderLine_ConveyorList
-CREATE TYPE dbo."usp_getsalesorderline_conveyorlist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "servicecontractname" text, "trafficlightid" integer, "salesorderlineid" integer, "deliverypalletstocklocationname" text, "checkedindatetime" timestamp, "assetid" integer, "conveyorstocklocationname" text, "modelgroupname" text, "compositeownerclientname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_conveyorlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_conveyorlist_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."badgeclientname",
-           t."compositedeliverydate",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."labelclientname",
-           t."manufacturerid",
-           t."manufacturername",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."trafficlightid",
-           t."salesorderlineid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
-           t."checkedindatetime",
-           t."assetid",
-           t."conveyorstocklocationname",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assettypeid" = $3)
-      AND ($4 IS NULL OR t."manufacturerid" = $4)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_DeleteIncorrectCheckIn
 CREATE FUNCTION dbo."usp_processsalesorderline_deleteincorrectcheckin"("assetserialno" text DEFAULT NULL, "isdeleteasset" boolean DEFAULT NULL, "isdeleteprocessedassetserviceitem" boolean DEFAULT NULL, "salesorderno" integer DEFAULT NULL)
