@@ -24,6 +24,7 @@ Public Class DatabaseFixture
   Private _standIn As Process
   Private _security As Process
   Public ReadOnly Property Port As Integer
+  Public ReadOnly Property PgPort As Integer
   Public ReadOnly Property SecurityWebServiceURL As String
 
   Public Sub New()
@@ -31,7 +32,7 @@ Public Class DatabaseFixture
     Directory.CreateDirectory(_dir)
     Dim root = RepoRoot()
     _setup = Path.Combine(root, "database", "setup.sh")
-    Dim pgPort = FreePort()
+    PgPort = FreePort()
     Dim securityPort = FreePort()
     Run("bash", $"""{_setup}"" --datadir ""{Path.Combine(_dir, "pgdata")}"" --port {pgPort} --security-port {securityPort} --user {User} --password ""{Password}""")
 

@@ -34,6 +34,12 @@ INSERT INTO dbo."conveyorlane" ("conveyorlaneid", "laneno", "iserror", "isunknow
 ON CONFLICT ("conveyorlaneid") DO NOTHING;
 DO $$ BEGIN PERFORM setval(pg_get_serial_sequence('dbo."conveyorlane"', 'conveyorlaneid'), (SELECT max("conveyorlaneid") FROM dbo."conveyorlane")); END $$;
 
+-- The colours of the traffic lights the API Testing screen and the API call lists show (green, amber, red,
+-- blue, yellow), where the lookup rows have none yet.
+UPDATE dbo."trafficlight" AS t SET "backcolorhex" = v.b, "forecolorhex" = v.f
+FROM (VALUES (1, '00B050', 'FFFFFF'), (2, 'FFC000', '000000'), (3, 'FF0000', 'FFFFFF'), (4, '0070C0', 'FFFFFF'), (5, 'FFFF00', '000000')) AS v (id, b, f)
+WHERE t."trafficlightid" = v.id AND t."backcolorhex" IS NULL;
+
 -- The settings row with the flags and name of its mode and the number of lanes and owner lanes.
 CREATE TYPE dbo."usp_getconfig_conveyormode_row" AS ("conveyormodeid" integer, "ischeckin" boolean, "ispostcheckinresort" boolean, "configid" integer, "deliverypalletstocklocationname" text, "postcheckinstockcagestocklocationname" text, "conveyorlanecount" integer, "conveyorlaneownerclientcount" integer, "conveyormodename" text, "dispatchpickdispatchorderid" integer, "dispatchpickstockcagestocklocationid" integer, "isdispatchpick" boolean, "isstocktakeresort" boolean, "stocktakeresortstocktakeid" integer, "dispatchpickstockcagestocklocationname" text, "postcheckinresortstocktakeid" integer, "postcheckinresortstocktakeref" text, "stocktakeresortstocktakeref" text, "postcheckinstocktakestocklocationid" integer, "stocktakeresortstocktakestocklocationid" integer, "stocktakeresortstockcagestocklocationname" text, "dispatchpalletresortdispatchpalletname" text, "dispatchpalletresortstocktakeid" integer, "dispatchpalletresortstocktakeref" text, "dispatchpalletresortstocktakestocklocationid" integer, "isdispatchpalletresort" boolean, "isthn" boolean);
 CREATE FUNCTION dbo."usp_getconfig_conveyormode"("configid" integer DEFAULT NULL)

@@ -46,7 +46,7 @@ Namespace ConveyorTestHarness.Details
         Friend Function Login_PostButton_Click(ByVal sender As Object, ByVal e As EventArgs) As ICustomMethodResult
 
             With _cfg.Fields
-                Return UpdateResponse(.LoginResponseTextBox, HttpPost($"Login?Username={.UsernameTextBox.Value}&Password={.PasswordTextBox.Value}"))
+                Return UpdateResponse(.LoginResponseTextBox, HttpPost($"Login?Username={Uri.EscapeDataString(If(.UsernameTextBox.Value, ""))}&Password={Uri.EscapeDataString(If(.PasswordTextBox.Value, ""))}"))
             End With
         End Function
 

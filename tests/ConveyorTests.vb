@@ -1,0 +1,129 @@
+' The conveyor web service stand-in (stubs/ConveyorWebService) as the API Testing screen
+' (ConveyorTestHarness.Details) calls it: the screen's own buttons post to remote server 6, which this
+' class points at a stand-in it starts on a free port, in front of DatabaseFixture's database.
+Imports System.Net
+Imports System.Net.Sockets
+Imports GALROREN.Common.DAL.Constants
+Imports GALROREN.Common.Helpers
+Imports Microsoft.Data.SqlClient
+Imports RalnoRo.WinForms.Security
+Imports RalnoRo.WinForms.Settings
+Imports Xunit
+Imports Harness = GALROREN.Main.Screens.ConveyorTestHarness.Details
+
+<Collection("database")>
+Public Class ConveyorTests
+  Implements IDisposable
+
+  Private ReadOnly _db As DatabaseFixture
+  Private ReadOnly _conveyor As Process
+  Private ReadOnly _dal As GALROREN.Common.DAL.AppDBService
+
+  Public Sub New(db As DatabaseFixture)
+    _db = db
+    _dal = db.NewDataLayer()
+    Dim l As New TcpListener(IPAddress.Loopback, 0)
+    l.Start()
+    Dim port = CType(l.LocalEndpoint, IPEndPoint).Port
+    l.Stop()
+    Dim exe = IO.Directory.GetFiles(IO.Path.Combine(RepoRoot(), "stubs", "ConveyorWebService", "bin"), "ConveyorWebService.exe", IO.SearchOption.AllDirectories).First()
+    _conveyor = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" --port {port} --pg-port {db.PgPort}") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+    Using conn As New SqlConnection($"Data Source=127.0.0.1,{db.Port};Initial Catalog={DatabaseFixture.Database};User ID={DatabaseFixture.UserName};Password={DatabaseFixture.Password};Encrypt=False")
+      conn.Open()
+      Using cmd As New SqlCommand("UPDATE dbo.RemoteServer SET ServerName = '127.0.0.1', Port = @p0 WHERE RemoteServerID = 6", conn)
+        cmd.Parameters.AddWithValue("@p0", port)
+        cmd.ExecuteNonQuery()
+      End Using
+    End Using
+    For i = 1 To 100
+      Try
+        Using c As New TcpClient("127.0.0.1", port)
+          Exit For
+        End Using
+      Catch ex As SocketException
+        Threading.Thread.Sleep(100)
+      End Try
+    Next
+    WFSV.CurrentUser = New RalnoRo.WinForms.Security.DBUser With {.DisplayName = "Test", .UserRole = "Admin", .SecurityContext = New SecurityContext(_dal.DBUserPermission.Get(DatabaseFixture.User).Data)}
+  End Sub
+
+  <Fact>
+  Public Sub ApiTestingLogsInChecksInAndReSortsAgainstTheDatabase()
+    Dim cfg As New Harness.Configuration()
+    cfg.Initialise(New Harness.SpawnParameters())
+    Dim fields = CType(CType(cfg, RalnoRo.WinForms.Base.Configuration).Fields, Harness.Fields)
+    Dim logic As New Harness.BusinessLogic(cfg)
+    Dim green = TrafficLightHelper.TrafficLightBGColour(Enums.TrafficLight.Green)
+    Dim red = TrafficLightHelper.TrafficLightBGColour(Enums.TrafficLight.Red)
+
+    ' Without a log in the service refuses; a wrong password is refused; the right one gives a key.
+    logic.ConveyorMode_GetButton_Click(Nothing, Nothing)
+    Shows(red, fields.ConveyorModeResponseTextBox)
+    fields.UsernameTextBox.Value = DatabaseFixture.User
+    fields.PasswordTextBox.Value = "not-the-password"
+    logic.Login_PostButton_Click(Nothing, Nothing)
+    Assert.Contains("The username or password is incorrect", CStr(fields.LoginResponseTextBox.Value))
+    logic.Login_ClearButton_Click(Nothing, Nothing)
+    fields.UsernameTextBox.Value = DatabaseFixture.User
+    fields.PasswordTextBox.Value = DatabaseFixture.Password
+    logic.Login_PostButton_Click(Nothing, Nothing)
+    Shows(green, fields.LoginResponseTextBox)
+
+    ' The mode comes from the settings as Conveyor Settings saves them; the service keeps it until the
+    ' save expires its cache.
+    For Each mode In {Enums.ConveyorMode.PostCheckInReSort, Enums.ConveyorMode.CheckIn}
+      Assert.True(_dal.Config_ConveyorModeID.Execute(mode).Success)
+      Assert.False(WebServiceHelper.ExpireAllCache().IsCriticalError)
+      logic.ConveyorMode_GetButton_Click(Nothing, Nothing)
+      Assert.Contains($"""conveyorModeID"": {CInt(mode)},", CStr(fields.ConveyorModeResponseTextBox.Value))
+    Next
+    Assert.Contains("""conveyorModeName"": ""Check In""", CStr(fields.ConveyorModeResponseTextBox.Value))
+
+    ' A check-in puts the asset on the conveyor and is listed with its lane among the API calls.
+    Dim serial = "CNV" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    logic.AssetCheckIn_ClearButton_Click(Nothing, Nothing)
+    fields.AssetSerialNoTextBox.Value = serial
+    logic.AssetCheckIn_PostButton_Click(Nothing, Nothing)
+    Shows(green, fields.AssetCheckInResponseTextBox)
+    Dim checkIn = _dal.AssetCheckIn_List.Get(Date.Today, Date.Today).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
+    Assert.Equal("Success", checkIn.Field(Of String)("ConveyorStatusName"))
+    Assert.Contains(_dal.SalesOrderLine_ConveyorList.Get().Data.AsEnumerable(), Function(r) r.Field(Of String)("AssetSerialNo") = serial)
+
+    ' Re-sorting in check-in mode, or an unknown serial number, gets the service's refusal.
+    logic.ConveyorLane_ByAssetSerialNo_ClearButton_Click(Nothing, Nothing)
+    fields.ReSortAssetSerialNoTextBox.Value = serial
+    logic.ConveyorLane_ByAssetSerialNo_PostButton_Click(Nothing, Nothing)
+    Assert.Contains("The conveyor is not in a Re-Sort mode", CStr(fields.ReSortResponseTextBox.Value))
+    Assert.True(_dal.Config_ConveyorModeID.Execute(Enums.ConveyorMode.PostCheckInReSort).Success)
+    logic.ConveyorLane_ByAssetSerialNo_ClearButton_Click(Nothing, Nothing)
+    fields.ReSortAssetSerialNoTextBox.Value = serial & "X"
+    logic.ConveyorLane_ByAssetSerialNo_PostButton_Click(Nothing, Nothing)
+    Shows(red, fields.ReSortResponseTextBox)
+    Assert.Contains($"Asset Serial No {serial}X was not found", CStr(fields.ReSortResponseTextBox.Value))
+    logic.ConveyorLane_ByAssetSerialNo_ClearButton_Click(Nothing, Nothing)
+    fields.ReSortAssetSerialNoTextBox.Value = serial
+    logic.ConveyorLane_ByAssetSerialNo_PostButton_Click(Nothing, Nothing)
+    Shows(green, fields.ReSortResponseTextBox)
+    Dim resorts = _dal.ConveyorAsset_List.Get(Date.Today, Date.Today).Data.AsEnumerable().Where(Function(r) r.Field(Of String)("AssetSerialNo").StartsWith(serial)).Select(Function(r) r.Field(Of String)("ConveyorStatusName")).ToList()
+    Assert.Equal({"Error", "Error", "Success"}, resorts)
+  End Sub
+
+  ''' <summary>The response box's traffic light, with the response as the message when it differs.</summary>
+  Private Shared Sub Shows(colour As Drawing.Color, response As RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox)
+    Assert.True(colour = response.ReadOnlyBackColor, CStr(response.Value))
+  End Sub
+
+  Private Shared Function RepoRoot() As String
+    Dim dir = New IO.DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+    While Not IO.File.Exists(IO.Path.Combine(dir.FullName, "GALROREN.slnx"))
+      dir = dir.Parent
+    End While
+    Return dir.FullName
+  End Function
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    WFSV.CurrentUser = Nothing
+    If Not _conveyor.HasExited Then _conveyor.Kill()
+  End Sub
+
+End Class
