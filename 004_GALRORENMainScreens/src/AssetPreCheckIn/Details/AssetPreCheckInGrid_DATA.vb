@@ -16,14 +16,14 @@ Module AssetPreCheckInGrid_DATA
         End If
 
         ' A stale or vanished entry is cleared, so later calls fail at the null check.
-        If Not AssetPreCheckIn_List.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= Date.Now Then
+        If Not Common.Helpers.APSV.DataLayer.AssetPreCheckIn_List.CacheExists(CacheItem.CacheItemID) Or CacheItem.ExpiryDateTime <= Date.Now Then
             CacheItem = Nothing
             Return False
         End If
 
         ' No child entry is allowed; only a stale one fails.
         If ChildCacheItem IsNot Nothing Then
-            If Not AssetPreCheckInItem_List.CacheExists(ChildCacheItem.CacheItemID) Or ChildCacheItem.ExpiryDateTime <= Date.Now Then
+            If Not Common.Helpers.APSV.DataLayer.AssetPreCheckInItem_List.CacheExists(ChildCacheItem.CacheItemID) Or ChildCacheItem.ExpiryDateTime <= Date.Now Then
                 ChildCacheItem = Nothing
                 Return False
             End If

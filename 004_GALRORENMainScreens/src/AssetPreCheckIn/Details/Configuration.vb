@@ -250,7 +250,7 @@ Public Overrides Sub Refresh()
                 If MyBase.IsContentShowing Then _businessLogic.RefreshGrids_AssetPreCheckInTab(Nothing, Nothing)
                 ' Exits inside the Try, so the Finally block below still reports the error.
                 If MyBase.IsAbortAndClose Then Exit Sub
-                _businessLogic.AssetPreCheckIn_RefreshControlPermissions()
+                _businessLogic.AssetPreCheckIn_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Refresh)
         End Select
 
         MyBase.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL).ResetScrollbars()
@@ -282,7 +282,7 @@ Public Overrides Sub Refresh()
         ' critical error is shown. This does not happen for validation failures.
         If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
             Me.DataBinder.IsDirty = False
-            Me.BusinessLogic.AssetPreCheckIn_RefreshControlPermissions()
+            Me.BusinessLogic.AssetPreCheckIn_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Refresh)
             MainForm.ScreenCriticalError(Me)
         End If
 

@@ -47,7 +47,7 @@ Namespace AssetPreCheckIn.Details
             If Not AssetPreCheckInGrid_DATA.CacheItem.Success Then
                Throw New ScreenDataException(AssetPreCheckInGrid_DATA.CacheItem, False, False)
             End If
-            screenFields.AssetPreCheckInGrid.ControlPermissions.RuntimePermissionType = GALROREN.Common.Constants.PermissionType.FULL
+            screenFields.AssetPreCheckInGrid.ControlPermissions.RuntimePermissionType = RalnoRo.WinForms.Security.PermissionType.Full
             Dim gridDataTable As DataTable = AssetPreCheckInGrid_DATA.CacheItem.Data
 
             'get all child data from disk
@@ -101,15 +101,15 @@ Namespace AssetPreCheckIn.Details
                ' The error button stays visible only when at least one error row was placed on the
                ' grid.
                If screenFields.AssetPreCheckInGrid.ErrorData.Rows.Count > invalidAssetPreCheckInIDList.Count Then
-                  Fields.AssetPreCheckInGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = GALROREN.Common.Constants.PermissionType.ENABLED
+                  Fields.AssetPreCheckInGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.Enabled
                Else
-                  Fields.AssetPreCheckInGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = GALROREN.Common.Constants.PermissionType.HIDDEN
+                  Fields.AssetPreCheckInGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.Hidden
                End If
 
                ' The grid is marked dirty so the next save tries those rows again.
                screenFields.AssetPreCheckInGrid.IsDirty = True
             Else
-               Fields.AssetPreCheckInGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = GALROREN.Common.Constants.PermissionType.HIDDEN
+               Fields.AssetPreCheckInGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.Hidden
                screenFields.AssetPreCheckInGrid.IsDirty = False
             End If
 
@@ -162,9 +162,9 @@ Namespace AssetPreCheckIn.Details
 
          ' The filter button is hidden until a client is selected.
          If _cfg.DataBinder.Filters_IsValid Then
-            screenFields.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = GALROREN.Common.Constants.PermissionType.FULL
+            screenFields.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Full
          Else
-            screenFields.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = GALROREN.Common.Constants.PermissionType.HIDDEN
+            screenFields.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Hidden
          End If
          screenFields = Nothing
       End Sub

@@ -15,7 +15,7 @@ Module FILTER_PANEL_DATA
         ' returns True without touching it.
         If fields.ConsignmentClientIDFilterComboBox.ControlPermissions.CurrentPermissionType = PermissionType.ReadWrite Then
             If ConsignmentClientID_CACHEITEM Is Nothing Then Return False
-            If Not Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) Or ConsignmentClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then
+            If Not Common.Helpers.APSV.DataLayer.Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) Or ConsignmentClientID_CACHEITEM.ExpiryDateTime <= Date.Now Then
                 ConsignmentClientID_CACHEITEM = Nothing
                 Return False
             End If
