@@ -31,7 +31,7 @@ Namespace StockLocation_Summary.Details
             ' The header is fixed at 118 high. It holds three rows of 32, 32 and 29 inside 10
             ' padding.
             sections.Add(New Layout.Views.ViewSection With {
-                .HeightSizeType = Forms.SizeType.Absolute,
+                .HeightSizeType = SizeType.Absolute,
                 .Height = 118
             })
             With sections
@@ -44,13 +44,13 @@ Namespace StockLocation_Summary.Details
                 'Title Panel
                 With .Item(0).ViewColumns(0)
                     .AddViewRow(New Layout.Views.ViewRow With {
-                        .HeightSizeType = Forms.SizeType.Absolute,
+                        .HeightSizeType = SizeType.Absolute,
                         .Height = 32
                     })
                     .ViewRows(0).ViewCells.Add(
                         New Layout.Views.ViewCell With {
                             .Control = _cfg.Fields.HeaderPanelTitleLabel,
-                            .WidthSizeType = Forms.SizeType.Percent,
+                            .WidthSizeType = SizeType.Percent,
                             .Width = 100
                         }
                     )
@@ -59,23 +59,23 @@ Namespace StockLocation_Summary.Details
                     .ViewRows(0).ViewCells.Add(
                         New Layout.Views.ViewCell With {
                             .Control = _cfg.Fields.HeaderPanelUserInfoLabel,
-                            .WidthSizeType = Forms.SizeType.Absolute,
+                            .WidthSizeType = SizeType.Absolute,
                             .Width = 300
                         }
                     )
                     .AddViewRow(New Layout.Views.ViewRow With {
-                        .HeightSizeType = Forms.SizeType.Absolute,
+                        .HeightSizeType = SizeType.Absolute,
                         .Height = 32
                     })
                     .ViewRows(1).ViewCells.Add(
                         New Layout.Views.ViewCell With {
                             .Control = _cfg.Fields.HeaderPanelSubTitleLabel,
-                            .WidthSizeType = Forms.SizeType.Percent,
+                            .WidthSizeType = SizeType.Percent,
                             .Width = 100
                         }
                     )
                     .AddViewRow(New Layout.Views.ViewRow With {
-                      .HeightSizeType = Forms.SizeType.Absolute,
+                      .HeightSizeType = SizeType.Absolute,
                       .Height = 29
                   })
                     ' An empty cell keeps the third 29-high row as blank space under the subtitle.
@@ -95,7 +95,7 @@ Namespace StockLocation_Summary.Details
                         .Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL,
                       .BackColor = ApplicationColor,
                       .ForeColor = MAINFORMSV.ForeColor,
-                      .WidthSizeType = Forms.SizeType.Absolute,
+                      .WidthSizeType = SizeType.Absolute,
                       .Width = 215,
                       .Padding = New Padding(5, 0, 0, 10)
                   })
@@ -103,7 +103,7 @@ Namespace StockLocation_Summary.Details
                     With .ViewColumns(0)
                         .AddViewRow(New Layout.Views.ViewRow With {
                             .Padding = New Padding(0, 0, 2, 0),
-                            .HeightSizeType = Forms.SizeType.Absolute,
+                            .HeightSizeType = SizeType.Absolute,
                             .Height = 41,
                             .ViewCells = New List(Of Layout.Views.ViewCell) From {
                                 New Layout.Views.ViewCell With {
@@ -111,7 +111,7 @@ Namespace StockLocation_Summary.Details
                                 },
                                 New Layout.Views.ViewCell With {
                                     .Control = _cfg.Fields.FilterPanelCollapseButton,
-                                    .WidthSizeType = Forms.SizeType.Absolute,
+                                    .WidthSizeType = SizeType.Absolute,
                                     .Width = 30
                                 }
                             }
@@ -129,7 +129,7 @@ Namespace StockLocation_Summary.Details
                         })
                         ' A 22-high row is reserved under the filters for the validation label.
                         .AddViewRow(New Layout.Views.ViewRow With {
-                            .HeightSizeType = Forms.SizeType.Absolute,
+                            .HeightSizeType = SizeType.Absolute,
                             .Height = 22,
                             .ViewCells = New List(Of Layout.Views.ViewCell) From {
                                  New Layout.Views.ViewCell() With {
@@ -141,14 +141,14 @@ Namespace StockLocation_Summary.Details
                         ' buttons.
                         .AddViewRow(New Layout.Views.ViewRow With {
                             .Padding = New Padding(5, 0, 10, 0),
-                            .HeightSizeType = Forms.SizeType.Absolute,
+                            .HeightSizeType = SizeType.Absolute,
                             .Height = 39,
                             .ViewCells = New List(Of Layout.Views.ViewCell) From {
                                 New Layout.Views.ViewCell With {
                                     .Control = _cfg.Fields.FilterPanelClearButton
                                 },
                                 New Layout.Views.ViewCell With {
-                                    .WidthSizeType = Forms.SizeType.Absolute,
+                                    .WidthSizeType = SizeType.Absolute,
                                     .Width = 10
                                 },
                                 New Layout.Views.ViewCell With {
@@ -163,19 +163,19 @@ Namespace StockLocation_Summary.Details
                         .BackColor = ApplicationColor,
                         .ForeColor = MAINFORMSV.ForeColor,
                         .Padding = New Padding(5, 0, 2, 10),
-                        .WidthSizeType = Forms.SizeType.Absolute,
+                        .WidthSizeType = SizeType.Absolute,
                         .Width = 0
                     })
                     ' ViewColumns(1) is the collapsed column just added. It shows only the expand
                     ' button and a 36-wide label.
                     With .ViewColumns(1)
                         .AddViewRow(New Layout.Views.ViewRow With {
-                            .HeightSizeType = Forms.SizeType.Absolute,
+                            .HeightSizeType = SizeType.Absolute,
                             .Height = 41,
                             .ViewCells = New List(Of Layout.Views.ViewCell) From {
                             New Layout.Views.ViewCell With {
                                 .Control = _cfg.Fields.FilterPanelExpandButton,
-                                .WidthSizeType = Forms.SizeType.Absolute,
+                                .WidthSizeType = SizeType.Absolute,
                                 .Width = 30
                             },
                             New Layout.Views.ViewCell
@@ -184,12 +184,12 @@ Namespace StockLocation_Summary.Details
 
                         ' The collapsed label gets a 36 x 100 cell so it fits the narrow column.
                         .AddViewRow(New Layout.Views.ViewRow With {
-                            .HeightSizeType = Forms.SizeType.Absolute,
+                            .HeightSizeType = SizeType.Absolute,
                             .Height = 100,
                             .ViewCells = New List(Of Layout.Views.ViewCell) From {
                             New Layout.Views.ViewCell With {
                                 .Control = _cfg.Fields.FilterPanelCollapsedFilterLabel,
-                                .WidthSizeType = Forms.SizeType.Absolute,
+                                .WidthSizeType = SizeType.Absolute,
                                 .Width = 36
                             }
                         }
@@ -226,11 +226,11 @@ Namespace StockLocation_Summary.Details
             Dim sections As New List(Of Layout.Views.ViewSection)
 
             sections.Add(New Layout.Views.ViewSection With {
-                .HeightSizeType = Forms.SizeType.Absolute,
+                .HeightSizeType = SizeType.Absolute,
                 .Height = 39
             })
             sections.Add(New Layout.Views.ViewSection With {
-                .HeightSizeType = Forms.SizeType.Percent,
+                .HeightSizeType = SizeType.Percent,
                 .Height = 100
             })
 
@@ -241,21 +241,21 @@ Namespace StockLocation_Summary.Details
                 ' The differant rows
                 ' Row 1 - Options Row
                 .Item(0).AddViewColumn(New Layout.Views.ViewColumn With {
-                        .WidthSizeType = Forms.SizeType.Absolute,
+                        .WidthSizeType = SizeType.Absolute,
                         .Width = 200,
                         .Padding = New Padding(10, 10, 10, 10)
                 })
                 ' Column / Button Row
                 With .Item(0).ViewColumns(0)
                     .AddViewRow(New Layout.Views.ViewRow With {
-                        .HeightSizeType = Forms.SizeType.Absolute,
+                        .HeightSizeType = SizeType.Absolute,
                         .Height = 29
                     })
                     ' The export button sits in a fixed 200-wide column, 160 wide with 6 bottom
                     ' padding.
                     .ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell With {
                             .Control = _cfg.Fields.StockLocation_Summary_ExportToExcelButton,
-                            .WidthSizeType = Forms.SizeType.Absolute,
+                            .WidthSizeType = SizeType.Absolute,
                             .Width = 160,
                             .Padding = New Padding(0, 0, 0, 6)
                      })
@@ -264,34 +264,34 @@ Namespace StockLocation_Summary.Details
                 ' The second column is sized by percent and holds only an empty cell, so it fills
                 ' the leftover width beside the button.
                 .Item(0).AddViewColumn(New Layout.Views.ViewColumn With {
-                        .WidthSizeType = Forms.SizeType.Percent,
+                        .WidthSizeType = SizeType.Percent,
                         .Width = 100,
                         .Padding = New Padding(10, 10, 10, 10)
                 })
                 With .Item(0).ViewColumns(1)
                     .AddViewRow(New Layout.Views.ViewRow With {
-                        .HeightSizeType = Forms.SizeType.Absolute,
+                        .HeightSizeType = SizeType.Absolute,
                         .Height = 29
                     })
                     .ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell With {
-                            .WidthSizeType = Forms.SizeType.Percent,
+                            .WidthSizeType = SizeType.Percent,
                             .Width = 100
                      })
                 End With
                 ' Set the width and height of the Custom Grid
                 .Item(1).AddViewColumn(New Layout.Views.ViewColumn With {
-                        .WidthSizeType = Forms.SizeType.Percent,
+                        .WidthSizeType = SizeType.Percent,
                         .Width = 100,
                         .Padding = New Padding(10, 10, 10, 10)
                 })
                 With .Item(1).ViewColumns(0) ' Left Hand View
                     .AddViewRow(New Layout.Views.ViewRow With {
-                        .HeightSizeType = Forms.SizeType.Percent,
+                        .HeightSizeType = SizeType.Percent,
                         .Height = 100
                     })
                     ' The grid is given 100% of both width and height, so it grows with the tab.
                     .ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell With {
-                            .WidthSizeType = Forms.SizeType.Percent,
+                            .WidthSizeType = SizeType.Percent,
                             .Width = 100,
                             .Control = _cfg.Fields.StockLocation_SummaryGrid,
                             .Padding = New Padding(0, 0, 0, 6)
@@ -319,11 +319,11 @@ Namespace StockLocation_Summary.Details
             Dim sections As New List(Of Layout.Views.ViewSection)
 
             sections.Add(New Layout.Views.ViewSection With {
-                .HeightSizeType = Forms.SizeType.Absolute,
+                .HeightSizeType = SizeType.Absolute,
                 .Height = 68
             })
             sections.Add(New Layout.Views.ViewSection With {
-                .HeightSizeType = Forms.SizeType.Percent,
+                .HeightSizeType = SizeType.Percent,
                 .Height = 100
             })
 
@@ -331,26 +331,26 @@ Namespace StockLocation_Summary.Details
             With sections
                 ' Row 1 - Options Row
                 .Item(0).AddViewColumn(New Layout.Views.ViewColumn With {
-                        .WidthSizeType = Forms.SizeType.Absolute,
+                        .WidthSizeType = SizeType.Absolute,
                         .Width = 200,
                         .Padding = New Padding(10, 10, 10, 10)
                 })
                 ' Column / Button Row
                 With .Item(0).ViewColumns(0)
                     .AddViewRow(New Layout.Views.ViewRow With {
-                        .HeightSizeType = Forms.SizeType.Absolute,
+                        .HeightSizeType = SizeType.Absolute,
                         .Height = 29
                     })
                     .ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell With {
                             .Control = _cfg.Fields.StockLocation_Item_ExportToExcelButton,
-                            .WidthSizeType = Forms.SizeType.Absolute,
+                            .WidthSizeType = SizeType.Absolute,
                             .Width = 160,
                             .Padding = New Padding(0, 0, 0, 6)
                      })
                 End With
                 ' Center
                 .Item(0).AddViewColumn(New Layout.Views.ViewColumn With {
-                        .WidthSizeType = Forms.SizeType.Percent,
+                        .WidthSizeType = SizeType.Percent,
                         .Width = 100,
                         .Padding = New Padding(10, 10, 10, 10)
                 })
@@ -358,30 +358,30 @@ Namespace StockLocation_Summary.Details
                 ' between the 200-wide button column and the 500-wide filter column.
                 With .Item(0).ViewColumns(1)
                     .AddViewRow(New Layout.Views.ViewRow With {
-                        .HeightSizeType = Forms.SizeType.Absolute,
+                        .HeightSizeType = SizeType.Absolute,
                         .Height = 29
                     })
                     .ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell With {
-                            .WidthSizeType = Forms.SizeType.Percent,
+                            .WidthSizeType = SizeType.Percent,
                             .Width = 100
                      })
                 End With
                 ' The filter column is fixed at 500. In each row the label takes 150 and its combo
                 ' box takes the rest.
                 .Item(0).AddViewColumn(New Layout.Views.ViewColumn With {
-                        .WidthSizeType = Forms.SizeType.Absolute,
+                        .WidthSizeType = SizeType.Absolute,
                         .Width = 500,
                         .Padding = New Padding(10, 10, 10, 10)
                 })
                 With .Item(0).ViewColumns(2)
                     .AddViewRow(New Layout.Views.ViewRow With {
-                        .HeightSizeType = Forms.SizeType.Absolute,
+                        .HeightSizeType = SizeType.Absolute,
                         .Height = 29
                     })
                     .ViewRows(0).ViewCells.Add(
                         New Layout.Views.ViewCell With {
                             .Control = _cfg.Fields.StockLocation_Item_StockLocationStockLocationIDFilterComboBox_Label,
-                            .WidthSizeType = Forms.SizeType.Absolute,
+                            .WidthSizeType = SizeType.Absolute,
                             .Width = 150,
                             .Padding = New Padding(0, 0, 0, 6)
                         }
@@ -389,7 +389,7 @@ Namespace StockLocation_Summary.Details
                     .ViewRows(0).ViewCells.Add(
                         New Layout.Views.ViewCell With {
                             .Control = _cfg.Fields.StockLocation_Item_StockLocationStockLocationIDFilterComboBox,
-                            .WidthSizeType = Forms.SizeType.Percent,
+                            .WidthSizeType = SizeType.Percent,
                             .Width = 100,
                             .Padding = New Padding(0, 0, 0, 6)
                         }
@@ -397,13 +397,13 @@ Namespace StockLocation_Summary.Details
                     ' The second filter row repeats the first row's 150 + percent split, so the
                     ' two combo boxes line up.
                     .AddViewRow(New Layout.Views.ViewRow With {
-                                .HeightSizeType = Forms.SizeType.Absolute,
+                                .HeightSizeType = SizeType.Absolute,
                                 .Height = 29
                           })
                     .ViewRows(1).ViewCells.Add(
                                 New Layout.Views.ViewCell With {
                                     .Control = _cfg.Fields.StockLocation_Item_StockLocationTypeIDFilterComboBox_Label,
-                                    .WidthSizeType = Forms.SizeType.Absolute,
+                                    .WidthSizeType = SizeType.Absolute,
                                     .Width = 150,
                                     .Padding = New Padding(0, 0, 0, 6)
                                 }
@@ -411,7 +411,7 @@ Namespace StockLocation_Summary.Details
                     .ViewRows(1).ViewCells.Add(
                                 New Layout.Views.ViewCell With {
                                     .Control = _cfg.Fields.StockLocation_Item_StockLocationTypeIDFilterComboBox,
-                                    .WidthSizeType = Forms.SizeType.Percent,
+                                    .WidthSizeType = SizeType.Percent,
                                     .Width = 100,
                                     .Padding = New Padding(0, 0, 0, 6)
                                 }
@@ -419,17 +419,17 @@ Namespace StockLocation_Summary.Details
                 End With
                 ' Set the width and height of the Custom Grid
                 .Item(1).AddViewColumn(New Layout.Views.ViewColumn With {
-                        .WidthSizeType = Forms.SizeType.Percent,
+                        .WidthSizeType = SizeType.Percent,
                         .Width = 100,
                         .Padding = New Padding(10, 10, 10, 10)
                 })
                 With .Item(1).ViewColumns(0) ' Left Hand View
                     .AddViewRow(New Layout.Views.ViewRow With {
-                        .HeightSizeType = Forms.SizeType.Percent,
+                        .HeightSizeType = SizeType.Percent,
                         .Height = 100
                     })
                     .ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell With {
-                            .WidthSizeType = Forms.SizeType.Percent,
+                            .WidthSizeType = SizeType.Percent,
                             .Width = 100,
                             .Control = _cfg.Fields.StockLocation_ItemGrid,
                             .Padding = New Padding(0, 0, 0, 6)
@@ -466,7 +466,7 @@ Namespace StockLocation_Summary.Details
                     ' The location label row is 23 high. It is kept shorter than the 29-high
                     ' control rows.
                     .AddViewRow(New Layout.Views.ViewRow With {
-                                .HeightSizeType = Forms.SizeType.Absolute,
+                                .HeightSizeType = SizeType.Absolute,
                                 .Height = 23,
                                 .ViewCells = New List(Of Layout.Views.ViewCell) From {
                                     New Layout.Views.ViewCell() With {
@@ -475,7 +475,7 @@ Namespace StockLocation_Summary.Details
                                                                                      }
                           })
                     .AddViewRow(New Layout.Views.ViewRow With {
-                                .HeightSizeType = Forms.SizeType.Absolute,
+                                .HeightSizeType = SizeType.Absolute,
                                 .Height = 29,
                                 .ViewCells = New List(Of Layout.Views.ViewCell) From {
                                     New Layout.Views.ViewCell() With {
@@ -485,13 +485,13 @@ Namespace StockLocation_Summary.Details
                           })
                     ' The 12-high rows have no cells and act only as spacing between the filters.
                     .AddViewRow(New Layout.Views.ViewRow With {
-                                .HeightSizeType = Forms.SizeType.Absolute,
+                                .HeightSizeType = SizeType.Absolute,
                                 .Height = 12
                                             })
                     ' The check box gets a fixed 13 wide and its label takes the rest of the row,
                     ' so the check boxes sit at the right edge.
                     .AddViewRow(New Layout.Views.ViewRow With {
-                                .HeightSizeType = Forms.SizeType.Absolute,
+                                .HeightSizeType = SizeType.Absolute,
                                 .Height = 29,
                                 .ViewCells = New List(Of Layout.Views.ViewCell) From {
                                     New Layout.Views.ViewCell() With {
@@ -499,17 +499,17 @@ Namespace StockLocation_Summary.Details
                                           },
                                     New Layout.Views.ViewCell() With {
                                           .Control = _cfg.Fields.HasAssetFilterCheckBox,
-                                          .WidthSizeType = Forms.SizeType.Absolute,
+                                          .WidthSizeType = SizeType.Absolute,
                                           .Width = 13
                                           }
                                                                                          }
                           })
                     .AddViewRow(New Layout.Views.ViewRow With {
-                                .HeightSizeType = Forms.SizeType.Absolute,
+                                .HeightSizeType = SizeType.Absolute,
                                 .Height = 12
                                             })
                     .AddViewRow(New Layout.Views.ViewRow With {
-                                .HeightSizeType = Forms.SizeType.Absolute,
+                                .HeightSizeType = SizeType.Absolute,
                                 .Height = 29,
                                 .ViewCells = New List(Of Layout.Views.ViewCell) From {
                                     New Layout.Views.ViewCell() With {
@@ -517,13 +517,13 @@ Namespace StockLocation_Summary.Details
                                           },
                                     New Layout.Views.ViewCell() With {
                                           .Control = _cfg.Fields.HasNoAssetFilterCheckBox,
-                                          .WidthSizeType = Forms.SizeType.Absolute,
+                                          .WidthSizeType = SizeType.Absolute,
                                           .Width = 13
                                           }
                                                                                          }
                           })
                     .AddViewRow(New Layout.Views.ViewRow With {
-                                .HeightSizeType = Forms.SizeType.Absolute,
+                                .HeightSizeType = SizeType.Absolute,
                                 .Height = 12
                                             })
                     .AddRow()
