@@ -20,7 +20,7 @@ Friend Module AssetStorageGrid_DATA
         If CacheItem Is Nothing Then Return False
         ' Or does not short-circuit, so both tests always run; an expiry equal to Date.Now already
         ' counts as expired.
-        If Not AssetStorage_List.CacheExists(CacheItem.CacheItemID) Or Date.Compare(CacheItem.ExpiryDateTime, Date.Now) <= 0 Then
+        If Not Common.Helpers.APSV.DataLayer.AssetStorage_List.CacheExists(CacheItem.CacheItemID) Or Date.Compare(CacheItem.ExpiryDateTime, Date.Now) <= 0 Then
             CacheItem = Nothing
             Return False
         Else

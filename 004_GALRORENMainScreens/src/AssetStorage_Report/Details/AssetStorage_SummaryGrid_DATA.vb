@@ -18,7 +18,7 @@ Friend Module AssetStorage_SummaryGrid_DATA
         If CacheItem Is Nothing Then Return False
         ' This is the same rule as the main grid, checked against AssetStorage_SummaryList: a
         ' missing cache entry or an expiry at or before Date.Now invalidates the item.
-        If Not AssetStorage_SummaryList.CacheExists(CacheItem.CacheItemID) Or Date.Compare(CacheItem.ExpiryDateTime, Date.Now) <= 0 Then
+        If Not Common.Helpers.APSV.DataLayer.AssetStorage_SummaryList.CacheExists(CacheItem.CacheItemID) Or Date.Compare(CacheItem.ExpiryDateTime, Date.Now) <= 0 Then
             ' Once cleared, every later call returns False straight away until a new item is
             ' assigned.
             CacheItem = Nothing

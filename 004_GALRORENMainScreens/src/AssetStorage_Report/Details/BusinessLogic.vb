@@ -97,7 +97,7 @@ Namespace AssetStorage_Report.Details
             Exit Sub
           ElseIf (e.KeyCode = Keys.F4) Then
             ' A filter column width of 0 is how a collapsed filter pane is detected.
-            If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
+            If RalnoRo.WinForms.Base.App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
               ' Filter Pane is Collapsed
               _cfg.Fields.FilterPanelExpandButton.Highlight()
             Else
@@ -172,7 +172,7 @@ Namespace AssetStorage_Report.Details
             ' Only rows with a SalesOrderLineID open the asset screen. The screen is opened with
             ' that row's AssetID.
             If row(Fields.AssetStorageGrid_Columns.SalesOrderLineID) IsNot Nothing Then
-              App.MainForm.OpenScreen(GetType(Asset.Details.Configuration), New Asset.Details.SpawnParameters() With {.AssetID = row(Fields.AssetStorageGrid_Columns.AssetID)})
+              RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Asset.Details.Configuration), New Asset.Details.SpawnParameters() With {.AssetID = row(Fields.AssetStorageGrid_Columns.AssetID)})
             End If
 
         End Select
@@ -239,14 +239,14 @@ Namespace AssetStorage_Report.Details
     End Sub
 
     Public Sub CollapseFilterButton_Click(sender As Object, e As EventArgs)
-      App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
+      RalnoRo.WinForms.Base.App.MainForm.CollapseFilterPanel(_cfg.IsContentShowing)
       ' This assumes the content panel holds at least one control, because Controls(0) is indexed
       ' directly.
       _cfg.SelectNextControl(_cfg.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.CONTENT_PANEL).Controls(0), True)
     End Sub
 
     Public Sub ExpandFilterButton_Click(sender As Object, e As EventArgs)
-      App.MainForm.ExpandFilterPanel(_cfg.IsContentShowing)
+      RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(_cfg.IsContentShowing)
       _cfg.SelectFirstFilter()
     End Sub
 

@@ -48,10 +48,10 @@ Namespace AssetStorage_Report.Details
 					)
 					' A failed fetch jumps to the Catch, which flags the screen to abort; the
 					' Finally then reports it.
-					If Not AssetStorageGrid_DATA.CacheItem.Success Then Throw New ScreenDataException(CType(AssetStorageGrid_DATA.CacheItem, CacheItemException), False, False)
+					If Not AssetStorageGrid_DATA.CacheItem.Success Then Throw New ScreenDataException(AssetStorageGrid_DATA.CacheItem, False, False)
 					' Grants runtime read-write access before the data is bound. It takes effect
 					' only when ApplyPermissionType runs after RefreshGrid.
-					CType(.AssetStorageGrid, GALROREN.Common.RalnoRoControls.BaseControls.BaseGridControl).ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
+					.AssetStorageGrid.ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
 
 					Dim dt As DataTable = AssetStorageGrid_DATA.CacheItem.Data
 
@@ -101,14 +101,14 @@ Namespace AssetStorage_Report.Details
 						' count above the dropped count means at least one error is visible, so
 						' the error button column is shown.
 						If .AssetStorageGrid.ErrorData.Rows.Count > errorAffectedIDs.Count Then
-							CType(Fields.AssetStorageGrid_Columns.COLUMN_ERRORBUTTON, GridControl.Column).ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
+							Fields.AssetStorageGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
 						Else
-							CType(Fields.AssetStorageGrid_Columns.COLUMN_ERRORBUTTON, GridControl.Column).ControlPermissions.DesignPermissionType = PermissionType.Invisible
+							Fields.AssetStorageGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.Invisible
 						End If
 						' The grid now holds unsaved edits carried over from the failed save.
 						.AssetStorageGrid.IsDirty = True
 					Else
-						CType(Fields.AssetStorageGrid_Columns.COLUMN_ERRORBUTTON, GridControl.Column).ControlPermissions.DesignPermissionType = PermissionType.Invisible
+						Fields.AssetStorageGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.Invisible
 						.AssetStorageGrid.IsDirty = False
 					End If
 					' Cleared once merged, so the next refresh fetches fresh data without
@@ -116,7 +116,7 @@ Namespace AssetStorage_Report.Details
 					.AssetStorageGrid.ErrorData = Nothing
 					.AssetStorageGrid.RefreshGrid(dt)
 
-					CType(.AssetStorageGrid, GALROREN.Common.RalnoRoControls.BaseControls.BaseGridControl).ControlPermissions.ApplyPermissionType()
+					.AssetStorageGrid.ControlPermissions.ApplyPermissionType()
 
 				Catch ex As ScreenDataException
 					_cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
@@ -145,8 +145,8 @@ Namespace AssetStorage_Report.Details
 					.AssetTypeIDFilterComboBox.SelectedValue,
 					.ConsignmentClientIDFilterComboBox.SelectedValue
 					)
-					If Not AssetStorage_SummaryGrid_DATA.CacheItem.Success Then Throw New ScreenDataException(CType(AssetStorage_SummaryGrid_DATA.CacheItem, CacheItemException), False, False)
-					CType(.AssetStorage_SummaryGrid, GALROREN.Common.RalnoRoControls.BaseControls.BaseGridControl).ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
+					If Not AssetStorage_SummaryGrid_DATA.CacheItem.Success Then Throw New ScreenDataException(AssetStorage_SummaryGrid_DATA.CacheItem, False, False)
+					.AssetStorage_SummaryGrid.ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
 
 					Dim dt As DataTable = AssetStorage_SummaryGrid_DATA.CacheItem.Data
 
@@ -187,19 +187,19 @@ Namespace AssetStorage_Report.Details
 						' The error button column is shown only when at least one error row was
 						' placed on the grid.
 						If .AssetStorage_SummaryGrid.ErrorData.Rows.Count > errorAffectedIDs.Count Then
-							CType(Fields.AssetStorage_SummaryGrid_Columns.COLUMN_ERRORBUTTON, GridControl.Column).ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
+							Fields.AssetStorage_SummaryGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
 						Else
-							CType(Fields.AssetStorage_SummaryGrid_Columns.COLUMN_ERRORBUTTON, GridControl.Column).ControlPermissions.DesignPermissionType = PermissionType.Invisible
+							Fields.AssetStorage_SummaryGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.Invisible
 						End If
 						.AssetStorage_SummaryGrid.IsDirty = True
 					Else
-						CType(Fields.AssetStorage_SummaryGrid_Columns.COLUMN_ERRORBUTTON, GridControl.Column).ControlPermissions.DesignPermissionType = PermissionType.Invisible
+						Fields.AssetStorage_SummaryGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.Invisible
 						.AssetStorage_SummaryGrid.IsDirty = False
 					End If
 					.AssetStorage_SummaryGrid.ErrorData = Nothing
 					.AssetStorage_SummaryGrid.RefreshGrid(dt)
 
-					CType(.AssetStorage_SummaryGrid, GALROREN.Common.RalnoRoControls.BaseControls.BaseGridControl).ControlPermissions.ApplyPermissionType()
+					.AssetStorage_SummaryGrid.ControlPermissions.ApplyPermissionType()
 
 				Catch ex As ScreenDataException
 					_cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)

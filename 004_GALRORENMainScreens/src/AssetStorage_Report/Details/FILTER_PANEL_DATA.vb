@@ -36,7 +36,7 @@ Friend Module FILTER_PANEL_DATA
             ' not.
             If ConsignmentClientID_CACHEITEM Is Nothing Then Return False
             ' Or evaluates both sides, and an expiry equal to Date.Now counts as expired.
-            If Not Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) Or Date.Compare(ConsignmentClientID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0 Then
+            If Not Common.Helpers.APSV.DataLayer.Client_SimpleList.CacheExists(ConsignmentClientID_CACHEITEM.CacheItemID) Or Date.Compare(ConsignmentClientID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0 Then
                 ' The first failing item ends the call, so items after it are neither examined nor
                 ' cleared in this call.
                 ConsignmentClientID_CACHEITEM = Nothing
@@ -47,7 +47,7 @@ Friend Module FILTER_PANEL_DATA
         'AssetTypeID Filter Cache
         If fields.AssetTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = PermissionType.Full Then
             If AssetTypeID_CACHEITEM Is Nothing Then Return False
-            If Not AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or Date.Compare(AssetTypeID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0 Then
+            If Not Common.Helpers.APSV.DataLayer.AssetType_SimpleList.CacheExists(AssetTypeID_CACHEITEM.CacheItemID) Or Date.Compare(AssetTypeID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0 Then
                 AssetTypeID_CACHEITEM = Nothing
                 Return False
             End If
@@ -56,7 +56,7 @@ Friend Module FILTER_PANEL_DATA
         'AssetModelID Filter Cache
         If fields.AssetModelIDFilterComboBox.ControlPermissions.CurrentPermissionType = PermissionType.Full Then
             If AssetModelID_CACHEITEM Is Nothing Then Return False
-            If Not AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID) Or Date.Compare(AssetModelID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0 Then
+            If Not Common.Helpers.APSV.DataLayer.AssetModel_SimpleList.CacheExists(AssetModelID_CACHEITEM.CacheItemID) Or Date.Compare(AssetModelID_CACHEITEM.ExpiryDateTime, Date.Now) <= 0 Then
                 AssetModelID_CACHEITEM = Nothing
                 Return False
             End If

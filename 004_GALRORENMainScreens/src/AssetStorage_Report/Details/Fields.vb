@@ -19,7 +19,7 @@ Namespace AssetStorage_Report.Details
     ''' </summary>
     Public Class Fields
 
-        Inherits IFields
+        Implements IFields
 
 #Region " Private Fields "
 
