@@ -482,52 +482,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_MergeDuplicateAll', NULL, NULL);
 END $$;
 
--- Silos/Asset_MissingStockLocationID
-CREATE TYPE dbo."usp_getasset_missingstocklocationid_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "ownerclientid" integer, "ownerclientname" text, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "manufacturername" text, "assetmodelname" text, "weighbridgeticketname" text, "assetmatchtypename" text, "compositedeliverydate" date, "badgeclientname" text, "labelclientname" text, "lastprocessedbyuid" integer, "lastprocessedtext" text, "lastprocesseduserinitials" text, "lastprocesseddatetime" timestamp, "modelgroupname" text, "locationid" integer, "locationname" text, "modelgroupid" integer, "servicecontractid" integer, "filterassetstatusid" integer, "returnreasonid" integer, "returnreasonname" text, "workflowtypeid" integer, "workflowtypename" text);
-CREATE FUNCTION dbo."usp_getasset_missingstocklocationid"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "lastprocessedbyuid" integer DEFAULT NULL, "lastprocesseddatefrom" date DEFAULT NULL, "lastprocesseddateto" date DEFAULT NULL, "locationid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getasset_missingstocklocationid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."ownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."salesorderlineid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."trafficlightid",
-           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."weighbridgeticketname",
-           t."assetmatchtypename",
-           t."compositedeliverydate",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
-           t."lastprocessedbyuid",
-           t."lastprocessedtext",
-           t."lastprocesseduserinitials",
-           t."lastprocesseddatetime",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."modelgroupid",
-           t."servicecontractid",
-           t."filterassetstatusid",
-           t."returnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."workflowtypeid",
-           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid")
-    FROM dbo."asset" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assettypeid" = $3)
-      AND ($4 IS NULL OR t."consignmentclientid" = $4)
-    ORDER BY t."assetid"
-$$;
-
 -- Silos/Asset_OverviewList
 CREATE TYPE dbo."usp_getasset_overviewlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "locationid" integer, "servicecontractname" text, "trafficlightid" integer, "manufactureyear" integer, "criticalfailurecategoryname" text, "instockstockcagestocklocationname" text, "instockstocklayerstocklocationfullname" text, "instockstocklayerstocklocationname" text, "modelgroupname" text, "compositeownerclientname" text);
 CREATE FUNCTION dbo."usp_getasset_overviewlist"("locationid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "instockstockcagestocklocationname" text DEFAULT NULL, "instockstocklayerstocklocationname" text DEFAULT NULL)
@@ -1640,31 +1594,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_End', NULL, '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetCount=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL'));
 END $$;
 
--- Silos/AssetStorage_List
-CREATE TYPE dbo."usp_getassetstorage_list_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "storagedaycount" integer, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text, "handlingunitstocklocationname" text);
-CREATE FUNCTION dbo."usp_getassetstorage_list"("fromdate" date DEFAULT NULL, "todate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetstorage_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           t."assetstatusname",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."checkedindatetime",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."salesorderlineid",
-           t."salesorderno",
-           t."servicecontractname",
-           t."storagedaycount",
-           t."stocklayerstocklocationfullname",
-           t."criticalfailurecategoryname",
-           t."handlingunitstocklocationname"
-    FROM dbo."assetstorage" t
-    ORDER BY t."assetstorageid"
-$$;
-
 -- Silos/AssetStorage_Overnight
 CREATE FUNCTION dbo."usp_processassetstorage_overnight"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -1691,28 +1620,6 @@ RETURNS SETOF dbo."usp_getassetstorage_reportlist_row" LANGUAGE sql STABLE AS $$
            t."storagedaycount",
            t."stocklayerstocklocationfullname",
            t."criticalfailurecategoryname"
-    FROM dbo."assetstorage" t
-    ORDER BY t."assetstorageid"
-$$;
-
--- Silos/AssetStorage_SummaryList
-CREATE TYPE dbo."usp_getassetstorage_summarylist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "servicecontractname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "totalassetcount" integer, "totalstoragedaycount" integer, "criticalfailurecategoryname" text, "handlingunitstocklocationname" text);
-CREATE FUNCTION dbo."usp_getassetstorage_summarylist"("fromdate" date DEFAULT NULL, "todate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetstorage_summarylist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetstatusname",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."servicecontractname",
-           t."stockcagestocklocationid",
-           t."stockcagestocklocationname",
-           t."totalassetcount",
-           t."totalstoragedaycount",
-           t."criticalfailurecategoryname",
-           t."handlingunitstocklocationname"
     FROM dbo."assetstorage" t
     ORDER BY t."assetstorageid"
 $$;
@@ -1870,13 +1777,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- CalcStockLocation
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/CalcStockLocation_StockAnalysis
-CREATE FUNCTION dbo."usp_getcalcstocklocation_stockanalysis"("consignmentclientid" integer DEFAULT NULL, "hasmixedstatus" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isalldestructionapproved" boolean DEFAULT NULL, "isalldispatchapproved" boolean DEFAULT NULL, "hasasset" boolean DEFAULT NULL)
-RETURNS SETOF dbo."calcstocklocation" LANGUAGE sql STABLE AS $$
-    SELECT t.* FROM dbo."calcstocklocation" t
-    ORDER BY t."calcstocklocationid"
-$$;
 
 -- Silos/CalcStockLocation_StockAnalysisRefresh
 CREATE FUNCTION dbo."usp_processcalcstocklocation_stockanalysisrefresh"()
@@ -6193,73 +6093,9 @@ $$;
 -- ForeignAssetActionImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ForeignAssetActionImport_Delete
-CREATE FUNCTION dbo."usp_processforeignassetactionimport_delete"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."foreignassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."consignmentclientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessForeignAssetActionImport_Delete', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ForeignAssetActionImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processforeignassetactionimport_deleteinvalid"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."foreignassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."consignmentclientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessForeignAssetActionImport_DeleteInvalid', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ForeignAssetActionImport_Validate
-CREATE FUNCTION dbo."usp_processforeignassetactionimport_validate"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessForeignAssetActionImport_Validate', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ForeignAssetAction
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ForeignAssetAction_Commit
-CREATE FUNCTION dbo."usp_processforeignassetaction_commit"("consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessForeignAssetAction_Commit', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ForeignAssetAction_InvalidImport
-CREATE TYPE dbo."usp_getforeignassetaction_invalidimport_row" AS ("actiontext" text, "assetserialno" text, "rowno" integer, "consignmentclientid" integer, "importforeignassetactionid" integer, "errormessage" text, "shorterrormessage" text);
-CREATE FUNCTION dbo."usp_getforeignassetaction_invalidimport"("consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getforeignassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."actiontext",
-           t."assetserialno",
-           t."rowno",
-           t."consignmentclientid",
-           t."importforeignassetactionid",
-           t."errormessage",
-           t."shorterrormessage"
-    FROM dbo."foreignassetaction" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."foreignassetactionid"
-$$;
-
--- Silos/ForeignAssetAction_ValidImport
-CREATE TYPE dbo."usp_getforeignassetaction_validimport_row" AS ("actiontext" text, "assetserialno" text, "rowno" integer, "consignmentclientid" integer, "importforeignassetactionid" integer);
-CREATE FUNCTION dbo."usp_getforeignassetaction_validimport"("consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getforeignassetaction_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."actiontext",
-           t."assetserialno",
-           t."rowno",
-           t."consignmentclientid",
-           t."importforeignassetactionid"
-    FROM dbo."foreignassetaction" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."foreignassetactionid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ForeignAssetDecision
@@ -6296,34 +6132,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ForeignAsset
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ForeignAsset_ConsignmentRecipientList
-CREATE TYPE dbo."usp_getforeignasset_consignmentrecipientlist_row" AS ("consignmentclientid" integer, "displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "isexternal" boolean);
-CREATE FUNCTION dbo."usp_getforeignasset_consignmentrecipientlist"("consignmentclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getforeignasset_consignmentrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."consignmentclientid",
-           t."displayname",
-           t."emailaddress",
-           t."isbcc",
-           t."iscc",
-           t."isexternal"
-    FROM dbo."foreignasset" t
-    ORDER BY t."foreignassetid"
-$$;
-
--- Silos/ForeignAsset_OriginatorRecipientList
-CREATE TYPE dbo."usp_getforeignasset_originatorrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "originatorclientid" integer, "isexternal" boolean);
-CREATE FUNCTION dbo."usp_getforeignasset_originatorrecipientlist"("originatorclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getforeignasset_originatorrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."displayname",
-           t."emailaddress",
-           t."isbcc",
-           t."iscc",
-           t."originatorclientid",
-           t."isexternal"
-    FROM dbo."foreignasset" t
-    ORDER BY t."foreignassetid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- Haulier
@@ -9296,34 +9104,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_ForeignAssetConfirmedSummaryList
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" AS ("foreignassetconfirmedcount" integer, "originatorclientid" integer, "originatorclientname" text, "originatoremailnotsentcount" integer, "originatoremailsentcount" integer, "hasoriginatoremailnotsent" boolean, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "hasoriginatoremailsent" boolean, "originatordaysexpiredcount" integer, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist"("originatorclientid" integer DEFAULT NULL, "hasoriginatoremailnotsent" boolean DEFAULT NULL, "hasactiveforeignassetrecipient" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."foreignassetconfirmedcount",
-           t."originatorclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."originatoremailnotsentcount",
-           t."originatoremailsentcount",
-           t."hasoriginatoremailnotsent",
-           t."approvedfordestructioncount",
-           t."approvedfordispatchcount",
-           t."hasoriginatoremailsent",
-           t."originatordaysexpiredcount",
-           t."hasnoactiveforeignassetrecipient",
-           t."hasactiveforeignassetrecipient"
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_ForeignAssetConsignmentClientEmailSent
-CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetconsignmentclientemailsent"("salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetConsignmentClientEmailSent', "usp_processsalesorderline_foreignassetconsignmentclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_ForeignAssetDecision
 CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetdecision"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "foreignassetactiontextid" integer DEFAULT NULL, "foreignassetdecisionid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "suggestedownerclientid" integer DEFAULT NULL, "compositebadgelabelclientid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -9422,66 +9202,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist_row
            t."hasdropdown",
            t."originatordaysexpiredcount"
     FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_ForeignAssetOriginatorClientEmailSent
-CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetoriginatorclientemailsent"("salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetOriginatorClientEmailSent', "usp_processsalesorderline_foreignassetoriginatorclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_ForeignAssetPendingList
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendinglist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "foreignassetconsignmentclientemailsentdatetime" timestamp, "foreignassetstatusname" text, "labelclientname" text, "locationname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "salesorderlineid" integer, "salesorderno" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendinglist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendinglist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."badgeclientname",
-           t."compositedeliverydate",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."foreignassetconsignmentclientemailsentdatetime",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
-           t."labelclientname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."manufacturername",
-           t."manufacturerserialno",
-           t."manufactureyear",
-           t."moduleserialno",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."salesorderlineid",
-           t."salesorderno"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."consignmentclientid" = $3)
-      AND ($4 IS NULL OR t."locationid" = $4)
-      AND ($5 IS NULL OR t."salesorderid" = $5)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_ForeignAssetPendingSummaryList
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "foreignassetpendingcount" integer, "consignmentdecisioninprogresscount" integer, "consignmentemailnotsentcount" integer, "consignmentemailsentcount" integer, "consignmentimportinprogresscount" integer, "hasconsignmentdecisioninprogress" boolean, "hasconsignmentemailnotsent" boolean, "hasconsignmentimportinprogress" boolean, "isimportable" boolean, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendingsummarylist"("consignmentclientid" integer DEFAULT NULL, "hasconsignmentemailnotsent" boolean DEFAULT NULL, "hasactiveforeignassetrecipient" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."foreignassetpendingcount",
-           t."consignmentdecisioninprogresscount",
-           t."consignmentemailnotsentcount",
-           t."consignmentemailsentcount",
-           t."consignmentimportinprogresscount",
-           t."hasconsignmentdecisioninprogress",
-           t."hasconsignmentemailnotsent",
-           t."hasconsignmentimportinprogress",
-           t."isimportable",
-           t."hasnoactiveforeignassetrecipient",
-           t."hasactiveforeignassetrecipient"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -12648,29 +12368,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_HandlingUnitParentStockLocationID', "usp_processstocklocation_handlingunitparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
 END $$;
 
--- Silos/StockLocation_ItemList
-CREATE TYPE dbo."usp_getstocklocation_itemlist_row" AS ("assetcount" integer, "hasasset" boolean, "isdispatchpallet" boolean, "ishandlingunit" boolean, "isnotdeliverypallet" boolean, "isstockcage" boolean, "itemstocklocationid" integer, "itemstocklocationname" text, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "stocklocationtypeid" integer, "stocklocationtypename" text, "hasnoasset" boolean, "locationid" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_itemlist"("hasasset" boolean DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "stocklocationtypeid" integer DEFAULT NULL, "hasnoasset" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_itemlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetcount",
-           t."hasasset",
-           t."isdispatchpallet",
-           t."ishandlingunit",
-           t."isnotdeliverypallet",
-           t."isstockcage",
-           t."itemstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
-           t."stocklocationstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."stocklocationtypeid",
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
-           t."hasnoasset",
-           t."locationid"
-    FROM dbo."stocklocation" t
-    WHERE ($5 IS NULL OR t."locationid" = $5)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_ItemReportList
 CREATE TYPE dbo."usp_getstocklocation_itemreportlist_row" AS ("assetcount" integer, "hasasset" boolean, "hasnoasset" boolean, "itemstocklocationid" integer, "itemstocklocationname" text, "locationid" integer, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "stocklocationtypeid" integer, "stocklocationtypename" text);
 CREATE FUNCTION dbo."usp_getstocklocation_itemreportlist"("hasasset" boolean DEFAULT NULL, "hasnoasset" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "stocklocationtypeid" integer DEFAULT NULL)
@@ -13167,25 +12864,6 @@ RETURNS SETOF dbo."usp_getstocklocation_suggestedstockcagecheckin_row" LANGUAGE 
       AND ($7 IS NULL OR t."salesorderid" = $7)
       AND ($8 IS NULL OR t."servicecontractid" = $8)
       AND ($10 IS NULL OR t."returnreasonid" = $10)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_Summary
-CREATE TYPE dbo."usp_getstocklocation_summary_row" AS ("assetcount" integer, "deliverypalletcount" integer, "dispatchpalletcount" integer, "handlingunitcount" integer, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "hasasset" boolean, "hasnoasset" boolean, "stockcagenohandlingunitcount" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_summary"("locationid" integer DEFAULT NULL, "hasasset" boolean DEFAULT NULL, "hasnoasset" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_summary_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetcount",
-           t."deliverypalletcount",
-           t."dispatchpalletcount",
-           t."handlingunitcount",
-           t."locationid",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."hasasset",
-           t."hasnoasset",
-           t."stockcagenohandlingunitcount"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."locationid" = $1)
     ORDER BY t."stocklocationid"
 $$;
 
