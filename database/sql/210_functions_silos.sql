@@ -9990,29 +9990,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_processingsummarylist_row" LANGUAGE sql
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_QuarantineList
-CREATE TYPE dbo."usp_getsalesorderline_quarantinelist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "quarantineaddcount" integer, "quarantineremovecount" integer, "quarantineaddpendingtransfercount" integer, "quarantineremovependingtransfercount" integer, "hasnoquarantineaddsalesorder" boolean, "hasnoquarantineremovesalesorder" boolean, "hasquarantineaddsalesorder" boolean, "hasquarantineremovesalesorder" boolean, "quarantineaddsalesorderid" integer, "quarantineaddsalesorderno" text, "quarantineremovesalesorderid" integer, "quarantineremovesalesorderno" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_quarantinelist"("consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_quarantinelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."quarantineaddcount",
-           t."quarantineremovecount",
-           t."quarantineaddpendingtransfercount",
-           t."quarantineremovependingtransfercount",
-           t."hasnoquarantineaddsalesorder",
-           t."hasnoquarantineremovesalesorder",
-           t."hasquarantineaddsalesorder",
-           t."hasquarantineremovesalesorder",
-           t."quarantineaddsalesorderid",
-           t."quarantineaddsalesorderno",
-           t."quarantineremovesalesorderid",
-           t."quarantineremovesalesorderno"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_ReceivedAsset_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_receivedasset_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer, "totalrepatriationassetcount" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_receivedasset_reportlist"("salesorderid" integer DEFAULT NULL)
@@ -11194,14 +11171,6 @@ RETURNS SETOF dbo."usp_getsalesordertransferline_list_row" LANGUAGE sql STABLE A
       AND ($2 IS NULL OR t."assettypeid" = $2)
     ORDER BY t."salesordertransferlineid"
 $$;
-
--- Silos/SalesOrderTransferLine_ServiceContractID
-CREATE FUNCTION dbo."usp_processsalesordertransferline_servicecontractid"("salesorderid" integer DEFAULT NULL, INOUT "salesordertransferlinecount" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_ServiceContractID', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderTransferLineCount=' || coalesce($2::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderTransferLine_ValidImport
 CREATE FUNCTION dbo."usp_getsalesordertransferline_validimport"()
