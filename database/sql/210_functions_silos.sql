@@ -914,14 +914,6 @@ BEGIN
     DELETE FROM dbo."assetinstance" t WHERE t."assetinstanceid" = $1;
 END $$;
 
--- Silos/AssetInstance_UpdateReverseRepairYNAnswerID
-CREATE FUNCTION dbo."usp_processassetinstance_updatereverserepairynanswerid"("assetinstanceid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetInstance_UpdateReverseRepairYNAnswerID', "usp_processassetinstance_updatereverserepairynanswerid"."assetinstanceid", '@AssetInstanceID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetMatchType
 -- ----------------------------------------------------------------------------------------------------
@@ -8530,14 +8522,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_bydispatchorderid_row" LANGUAGE sql STA
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_CalcSuggestedServiceContractID
-CREATE FUNCTION dbo."usp_processsalesorderline_calcsuggestedservicecontractid"("clientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CalcSuggestedServiceContractID', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_CheckInChangeList
 CREATE TYPE dbo."usp_getsalesorderline_checkinchangelist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "manufacturername" text, "manufactureyear" integer, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "salesorderlineid" integer, "servicecontractname" text, "salesorderid" integer, "assetstatusname" text, "consignmentclientid" integer, "consignmentclientname" text, "salesorderno" integer, "assetid" integer, "originalservicecontractname" text, "checkedindate" date, "isservicecontractdiff" boolean);
 CREATE FUNCTION dbo."usp_getsalesorderline_checkinchangelist"("salesorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "isservicecontractdiff" boolean DEFAULT NULL)
@@ -10550,15 +10534,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_servicecontractid_row" LANGUAGE sql STA
       AND ($10 IS NULL OR t."webuid" = $10)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_ServiceContractID
-CREATE FUNCTION dbo."usp_processsalesorderline_servicecontractid"("servicecontractid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "manufactureyearfrom" integer DEFAULT NULL, "manufactureyearto" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "servicecontractid" = coalesce($1, t."servicecontractid"), "assetmodelid" = coalesce($2, t."assetmodelid"), "assetserialno" = coalesce($3, t."assetserialno"), "assettypeid" = coalesce($4, t."assettypeid"), "consignmentclientid" = coalesce($7, t."consignmentclientid"), "manufacturerid" = coalesce($8, t."manufacturerid"), "manufactureyearfrom" = coalesce($9, t."manufactureyearfrom"), "manufactureyearto" = coalesce($10, t."manufactureyearto"), "stockcagestocklocationname" = coalesce($11, t."stockcagestocklocationname"), "badgeclientid" = coalesce($12, t."badgeclientid"), "labelclientid" = coalesce($13, t."labelclientid") WHERE t."salesorderlineid" = $14;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ServiceContractID', "usp_processsalesorderline_servicecontractid"."salesorderlineid", '@ServiceContractID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetModelID=' || coalesce($2::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($3::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($4::text, 'NULL') || ', ' || '@CheckedInDateFrom=' || coalesce($5::text, 'NULL') || ', ' || '@CheckedInDateTo=' || coalesce($6::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($7::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufactureYearFrom=' || coalesce($9::text, 'NULL') || ', ' || '@ManufactureYearTo=' || coalesce($10::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($11::text, 'NULL') || ', ' || '@BadgeClientID=' || coalesce($12::text, 'NULL') || ', ' || '@LabelClientID=' || coalesce($13::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($14::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderLine_ServiceContractTransferList
 CREATE TYPE dbo."usp_getsalesorderline_servicecontracttransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);

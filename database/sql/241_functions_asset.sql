@@ -211,3 +211,50 @@ BEGIN
         WHERE s.assetserviceitemid = $1 AND x.salesorderlineid = s.salesorderlineid;
     END IF;
 END $$;
+
+-- Service Contract Req: the service contract given goes to the line given, else to every checked-in line
+-- without one that matches the filters; its asset leaves the "Service Contract Req" status.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_ServiceContractID(servicecontractid integer DEFAULT NULL, assetmodelid integer DEFAULT NULL,
+        assetserialno text DEFAULT NULL, assettypeid integer DEFAULT NULL, checkedindatefrom date DEFAULT NULL, checkedindateto date DEFAULT NULL,
+        consignmentclientid integer DEFAULT NULL, manufacturerid integer DEFAULT NULL, manufactureyearfrom integer DEFAULT NULL,
+        manufactureyearto integer DEFAULT NULL, stockcagestocklocationname text DEFAULT NULL, badgeclientid integer DEFAULT NULL,
+        labelclientid integer DEFAULT NULL, salesorderlineid integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    IF $1 IS NULL THEN
+        RAISE EXCEPTION '*Please select a Service Contract';
+    END IF;
+    WITH lines AS (
+        UPDATE dbo.salesorderline x SET servicecontractid = $1,
+            servicecontractfullname = (SELECT c.servicecontractfullname FROM dbo.servicecontract c WHERE c.servicecontractid = $1)
+        WHERE x.checkedindate IS NOT NULL AND (x.salesorderlineid = $14 OR ($14 IS NULL AND x.servicecontractid IS NULL
+            AND ($2 IS NULL OR x.assetmodelid = $2) AND ($3 IS NULL OR upper(x.assetserialno) = upper(btrim($3)))
+            AND ($4 IS NULL OR x.assettypeid = $4) AND ($5 IS NULL OR x.checkedindate >= $5) AND ($6 IS NULL OR x.checkedindate <= $6)
+            AND ($7 IS NULL OR x.consignmentclientid = $7) AND ($8 IS NULL OR x.manufacturerid = $8)
+            AND ($9 IS NULL OR x.manufactureyear >= $9) AND ($10 IS NULL OR x.manufactureyear <= $10)
+            AND ($11 IS NULL OR upper(x.stockcagestocklocationname) = upper(btrim($11)))
+            AND ($12 IS NULL OR x.badgeclientid = $12) AND ($13 IS NULL OR x.labelclientid = $13)))
+        RETURNING x.assetid)
+    UPDATE dbo.asset a SET servicecontractid = $1, assetstatusid = CASE WHEN a.assetstatusid = 26 THEN 9 ELSE a.assetstatusid END
+    WHERE a.assetid IN (SELECT l.assetid FROM lines l);
+END $$;
+
+-- Invalid Transfer Req: a client's lines in stock whose service contract is not one of that client's
+-- active ones get the client's (default) active contract for their asset type as the suggested one.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CalcSuggestedServiceContractID(clientid integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.salesorderline x SET suggestedservicecontractid = (SELECT c.servicecontractid FROM dbo.servicecontract c
+            WHERE c.clientid = x.consignmentclientid AND c.isactive AND (c.assettypeid IS NULL OR c.assettypeid = x.assettypeid)
+            ORDER BY c.isdefault DESC, c.servicecontractid LIMIT 1),
+        isservicecontractdiff = true
+    WHERE x.isinstock AND ($1 IS NULL OR x.consignmentclientid = $1)
+      AND NOT EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.servicecontractid = x.servicecontractid
+                      AND c.clientid = x.consignmentclientid AND c.isactive);
+$$;
+
+-- Undoing a reverse repair separation at check-in: the parent asset's 'Reverse Repair?' is No.
+CREATE FUNCTION dbo.usp_ProcessAssetInstance_UpdateReverseRepairYNAnswerID(assetinstanceid integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.salesorderline x SET reverserepairynanswerid = (SELECT y.ynanswerid FROM dbo.ynanswer y WHERE y.ynanswername = 'No')
+    WHERE x.assetinstanceid = $1;
+$$;

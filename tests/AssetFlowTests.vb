@@ -1,0 +1,122 @@
+' One asset through the asset area (issue 18), through the Silos its screens call on AppDBService: check-in
+' into a cage layer, processing, completing the layer, moving the cage, a transfer list and a stocktake.
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.DAL.Constants.Enums
+Imports Xunit
+
+<Collection("database")>
+Public Class AssetFlowTests
+
+  Private ReadOnly _dal As AppDBService
+
+  Public Sub New(db As DatabaseFixture)
+    _dal = db.NewDataLayer()
+    Assert.True(_dal.OpenConn($"127.0.0.1,{db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), _dal.DBConnection.ConnectionError)
+  End Sub
+
+  ''' <summary>Checks an asset in on a new order into layer 1 of a new two-layer cage, as the check-in screen
+  ''' does (check in, then the order's totals); gives the cage's ID and the order line's.</summary>
+  Private Function CheckIn(serialNo As String, Optional serviceContractID As Integer? = Nothing) As (CageID As Integer, LineID As Integer)
+    Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(order.Success, order.ExtendedErrorMessage)
+    Dim cage = _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1)
+    Assert.True(cage.Success, cage.ExtendedErrorMessage)
+    Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.ReturnValue, AssetSerialNo:=serialNo, ServiceContractID:=serviceContractID,
+                                                   StockCageStockLocationName:="C" & cage.ReturnValue, StockLayerStockLocationName:="1")
+    Assert.True(line.Success, line.ExtendedErrorMessage)
+    Dim totals = _dal.SalesOrder_CalcTotals.Execute(order.ReturnValue, Nothing, Nothing, Nothing, False, Nothing)
+    Assert.True(totals.Success, totals.ExtendedErrorMessage)
+    Return (cage.ReturnValue.Value, line.ReturnValue.Value)
+  End Function
+
+  Private Function Layer(cageID As Integer, name As String) As DataRow
+    Dim layers = _dal.StockLocation_StockLayerList.Get(False, cageID)
+    Assert.True(layers.Success, layers.ExtendedErrorMessage)
+    Return layers.Data.Select($"STOCKLOCATIONNAME = '{name}'").Single()
+  End Function
+
+  <Fact>
+  Public Sub CheckedInAssetStandsInItsLayerAndTheLayerCompletesOnlyWithAssets()
+    Dim placed = CheckIn("AF-LAYER")
+    Assert.Equal(1, Layer(placed.CageID, "1").Field(Of Integer)(Silos.StockLocation_StockLayerList.Fields.ASSETCOUNT))
+
+    Dim empty = _dal.StockLocation_CompleteStockLayer.Execute(False, "C" & placed.CageID, "2")
+    Assert.False(empty.Success)
+    Assert.Equal(ErrorType.SQLValidation, empty.ErrorTypeID)
+    Assert.Contains("is empty", empty.ErrorMessage)
+
+    Dim complete = _dal.StockLocation_CompleteStockLayer.Execute(False, "C" & placed.CageID, "1")
+    Assert.True(complete.Success, complete.ExtendedErrorMessage)
+    Assert.True(Layer(placed.CageID, "1").Field(Of Boolean)(Silos.StockLocation_StockLayerList.Fields.ISSTOCKLAYERCOMPLETE))
+  End Sub
+
+  <Fact>
+  Public Sub ProcessingStepsComeFromTheServiceContractAndASavedStepIsProcessed()
+    Dim contract = _dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "AF contract", Nothing, False, Nothing, True)
+    Assert.True(contract.Success, contract.ExtendedErrorMessage)
+    Dim item = _dal.ServiceItem.Save(contract.ReturnValue, Nothing, "Visual", 1, False, False, False, Nothing, Nothing, True, Nothing)
+    Assert.True(item.Success, item.ExtendedErrorMessage)
+    Dim placed = CheckIn("AF-PROCESS", contract.ReturnValue)
+
+    Assert.True(_dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, placed.LineID, Nothing).Success)
+    Dim steps = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID)
+    Dim stepID = steps.Data.Rows.Cast(Of DataRow).Single().Field(Of Integer)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMID)
+    Dim saved = _dal.AssetServiceItem.Save(stepID, "no marks", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(saved.Success, saved.ExtendedErrorMessage)
+
+    Assert.True(_dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, placed.LineID, Nothing).Success)
+    Dim processed = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID).Data.Rows(0)
+    Assert.Equal("Pass", processed.Field(Of String)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMSTATUSNAME))
+  End Sub
+
+  <Fact>
+  Public Sub MovedCageStandsInItsHandlingUnitAndAnUnknownPlaceIsRefused()
+    Dim placed = CheckIn("AF-MOVE")
+    Dim unit = _dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, False, 1, Nothing)
+    Assert.True(unit.Success, unit.ExtendedErrorMessage)
+
+    Dim unknown = _dal.StockLocation_StockCageParentStockLocationID.Execute("NO-SUCH-PLACE", placed.CageID)
+    Assert.Equal(ErrorType.SQLValidation, unknown.ErrorTypeID)
+    Dim moved = _dal.StockLocation_StockCageParentStockLocationID.Execute("H" & unit.ReturnValue, placed.CageID)
+    Assert.True(moved.Success, moved.ExtendedErrorMessage)
+
+    Dim cage = _dal.StockLocation_SimpleList.Get(placed.CageID, False, Nothing)
+    Assert.Equal("H" & unit.ReturnValue, cage.Data.Rows(0).Field(Of String)(Silos.StockLocation_SimpleList.Fields.PARENTSTOCKLOCATIONNAME))
+  End Sub
+
+  <Fact>
+  Public Sub CompletedTransferListTakesItsReceivedCageToTheOtherWarehouse()
+    Dim placed = CheckIn("AF-TRANSFER")
+    Dim list = _dal.PickList.Save(Nothing, 1, 2, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(list.Success, list.ExtendedErrorMessage)
+    Assert.False(_dal.PickList_Confirm.Execute(list.ReturnValue, False).Success) ' nothing on it yet
+    Assert.True(_dal.PickListItem.Save(list.ReturnValue, Nothing, "C" & placed.CageID).Success)
+    Assert.True(_dal.PickList_Confirm.Execute(list.ReturnValue, False).Success)
+    Assert.True(_dal.PickListItem_Received.Execute("C" & placed.CageID, Nothing, False, list.ReturnValue).Success)
+
+    Dim complete = _dal.PickList_Complete.Execute(list.ReturnValue, False)
+    Assert.True(complete.Success, complete.ExtendedErrorMessage)
+    Assert.Equal("Complete", _dal.PickList.Get(list.ReturnValue).Data.Rows(0).Field(Of String)(Silos.PickList.Fields.PICKLISTSTATUSNAME))
+    Assert.Equal(2, _dal.StockLocation_SimpleList.Get(placed.CageID, False, Nothing).Data.Rows(0).Field(Of Integer)(Silos.StockLocation_SimpleList.Fields.LOCATIONID))
+  End Sub
+
+  <Fact>
+  Public Sub StocktakeOfTheCageFindsTheAssetAndCompletesOnceTheCageIs()
+    Dim placed = CheckIn("AF-STOCKTAKE")
+    Dim stocktake = _dal.StockTake.Save(1, Nothing, Nothing, Nothing)
+    Assert.True(stocktake.Success, stocktake.ExtendedErrorMessage)
+    Dim cage = _dal.StocktakeStockLocation_StockCage.Save(stocktake.ReturnValue, Nothing, "C" & placed.CageID)
+    Assert.True(cage.Success, cage.ExtendedErrorMessage)
+    Dim scanned = _dal.StocktakeAsset.Save(Nothing, Nothing, "AF-STOCKTAKE", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, cage.ReturnValue, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(scanned.Success, scanned.ExtendedErrorMessage)
+
+    Assert.Equal(ErrorType.SQLValidation, _dal.Stocktake_Complete.Execute(stocktake.ReturnValue).ErrorTypeID) ' its cage is still open
+    Assert.True(_dal.StocktakeStockLocation_Complete.Execute(cage.ReturnValue, Nothing).Success)
+    Assert.True(_dal.Stocktake_Complete.Execute(stocktake.ReturnValue).Success)
+
+    Dim row = _dal.StockTake.Get(stocktake.ReturnValue).Data.Rows(0)
+    Assert.True(row.Field(Of Boolean)(Silos.StockTake.Fields.ISCOMPLETE))
+    Assert.Equal(1, row.Field(Of Integer)(Silos.StockTake.Fields.TOTALSTOCKTAKEASSETCOUNT))
+  End Sub
+
+End Class
