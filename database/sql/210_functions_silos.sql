@@ -388,79 +388,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_FindAndReplace', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@BadgeClientID=' || coalesce($3::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($4::text, 'NULL') || ', ' || '@NewAssetModelID=' || coalesce($5::text, 'NULL') || ', ' || '@NewAssetTypeID=' || coalesce($6::text, 'NULL') || ', ' || '@NewBadgeClientID=' || coalesce($7::text, 'NULL') || ', ' || '@NewManufacturerID=' || coalesce($8::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($9::text, 'NULL'));
 END $$;
 
--- Silos/Asset_List
-CREATE TYPE dbo."usp_getasset_list_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assettypeid" integer, "assettypename" text, "locationid" integer, "manufactureyear" integer, "moduleserialno" text, "assetmatchtypename" text, "assetstatusname" text, "compositedeliverydate" date, "servicecontractname" text, "manufacturerserialno" text, "consignmentclientname" text, "filterassetstatusid" integer, "salesorderno" integer, "trafficlightid" integer, "assetmodelname" text, "manufacturerid" integer, "manufacturername" text, "salesorderlinecount" integer, "badgeclientid" integer, "badgeclientname" text, "labelclientid" integer, "labelclientname" text, "weighbridgeticketname" text, "criticalfailserviceitemshortnotes" text, "isinstorage" boolean, "isnotinstorage" boolean, "salesorderid" integer, "consignmentclientid" integer, "servicecontractid" integer, "lastprocessedtext" text, "filterservicetypeid" integer, "hasnomanufactureyear" boolean, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "instockhandlingunitstocklocationname" text, "instockstockcagestocklocationid" integer, "instockstocklocationstocklocationid" integer, "instockstocklocationstocklocationname" text, "locationname" text, "filterassetmatchtypeid" integer, "modelgroupname" text, "instockdispatchpalletstocklocationid" integer, "isdispatchlayer" boolean, "isinstockanddispatchlayerorstocklayer" boolean, "isstocklayer" boolean, "instockstocklocationname" text, "instockstocklocationno" integer, "compositeownerclientid" integer, "compositeownerclientname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text);
-CREATE FUNCTION dbo."usp_getasset_list"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "deliveryfromdate" date DEFAULT NULL, "deliverytodate" date DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "filterservicetypeid" integer DEFAULT NULL, "hasnomanufactureyear" boolean DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "instockhandlingunitstocklocationname" text DEFAULT NULL, "instockstocklocationstocklocationid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "instockstocklocationname" text DEFAULT NULL, "instockstocklocationno" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           t."assetserialno",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."locationid",
-           t."manufactureyear",
-           t."moduleserialno",
-           t."assetmatchtypename",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."compositedeliverydate",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."manufacturerserialno",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."filterassetstatusid",
-           t."salesorderno",
-           t."trafficlightid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."manufacturerid",
-           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
-           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."assetid" = t."assetid"),
-           t."badgeclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
-           t."labelclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
-           t."weighbridgeticketname",
-           t."criticalfailserviceitemshortnotes",
-           t."isinstorage",
-           t."isnotinstorage",
-           t."salesorderid",
-           t."consignmentclientid",
-           t."servicecontractid",
-           t."lastprocessedtext",
-           t."filterservicetypeid",
-           t."hasnomanufactureyear",
-           t."criticalfailurecategoryid",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."instockhandlingunitstocklocationname",
-           t."instockstockcagestocklocationid",
-           t."instockstocklocationstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstocklocationstocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."filterassetmatchtypeid",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           t."instockdispatchpalletstocklocationid",
-           t."isdispatchlayer",
-           t."isinstockanddispatchlayerorstocklayer",
-           t."isstocklayer",
-           t."instockstocklocationname",
-           t."instockstocklocationno",
-           t."compositeownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           t."returnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."modelgroupid",
-           t."workflowtypeid",
-           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid")
-    FROM dbo."asset" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assettypeid" = $3)
-      AND ($5 IS NULL OR t."manufactureyear" = $5)
-      AND ($9 IS NULL OR t."manufacturerid" = $9)
-      AND ($10 IS NULL OR t."badgeclientid" = $10)
-      AND ($11 IS NULL OR t."labelclientid" = $11)
-      AND ($15 IS NULL OR t."consignmentclientid" = $15)
-    ORDER BY t."assetid"
-$$;
-
 -- Silos/Asset_MergeDuplicate
 CREATE FUNCTION dbo."usp_processasset_mergeduplicate"(INOUT "assetid" integer DEFAULT NULL, "newassetid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -528,60 +455,6 @@ RETURNS SETOF dbo."usp_getasset_missingstocklocationid_row" LANGUAGE sql STABLE 
     ORDER BY t."assetid"
 $$;
 
--- Silos/Asset_OverviewList
-CREATE TYPE dbo."usp_getasset_overviewlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "locationid" integer, "servicecontractname" text, "trafficlightid" integer, "manufactureyear" integer, "criticalfailurecategoryname" text, "instockstockcagestocklocationname" text, "instockstocklayerstocklocationfullname" text, "instockstocklayerstocklocationname" text, "modelgroupname" text, "compositeownerclientname" text);
-CREATE FUNCTION dbo."usp_getasset_overviewlist"("locationid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "instockstockcagestocklocationname" text DEFAULT NULL, "instockstocklayerstocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getasset_overviewlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."locationid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."trafficlightid",
-           t."manufactureyear",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstockcagestocklocationid"),
-           t."instockstocklayerstocklocationfullname",
-           t."instockstocklayerstocklocationname",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
-    FROM dbo."asset" t
-    WHERE ($2 IS NULL OR t."manufactureyear" = $2)
-    ORDER BY t."assetid"
-$$;
-
--- Silos/Asset_Query
-CREATE TYPE dbo."usp_getasset_query_row" AS ("assetid" integer, "assetmatchtypename" text, "assetserialno" text, "assetstatusname" text, "consignmentclientname" text, "salesorderno" integer, "salesorderlineid" integer, "dispatchorderno" integer, "locationname" text, "servicecontractfullname" text, "isinstock" boolean, "instockhandlingunitstocklocationname" text, "instockstocklocationfullname" text, "instockstocklocationstocklocationname" text, "assetmatchtypetrafficlightid" integer, "trafficlightid" integer, "compositeownerclientname" text, "isconveyor" boolean, "isnotconveyor" boolean, "modelgroupname" text, "returnreasonname" text);
-CREATE FUNCTION dbo."usp_getasset_query"("assetid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getasset_query_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmatchtypename",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."salesorderno",
-           t."salesorderlineid",
-           t."dispatchorderno",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."servicecontractfullname",
-           t."isinstock",
-           t."instockhandlingunitstocklocationname",
-           t."instockstocklocationfullname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstocklocationstocklocationid"),
-           t."assetmatchtypetrafficlightid",
-           t."trafficlightid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           t."isconveyor",
-           t."isnotconveyor",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
-    FROM dbo."asset" t
-    WHERE ($1 IS NULL OR t."assetid" = $1)
-    ORDER BY t."assetid"
-$$;
-
 -- Silos/Asset_Refresh
 CREATE FUNCTION dbo."usp_processasset_refresh"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -589,32 +462,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_Refresh', NULL, NULL);
 END $$;
-
--- Silos/Asset_Search
-CREATE TYPE dbo."usp_getasset_search_row" AS ("assetid" integer, "assettypename" text, "assetfullname" text, "assetserialno" text, "trafficlightid" integer, "ownerclientname" text, "assetmodelname" text, "manufacturername" text, "badgeclientname" text, "assetstatusname" text, "locationid" integer, "isinstock" boolean, "salesorderlineid" integer, "simimeino" text, "simrecoveredynanswerid" integer, "stockcagestocklocationname" text, "issimrecoveryatdestruction" boolean);
-CREATE FUNCTION dbo."usp_getasset_search"("dbsearchtext" text DEFAULT NULL, "assetid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getasset_search_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."assetfullname",
-           t."assetserialno",
-           t."trafficlightid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."locationid",
-           t."isinstock",
-           t."salesorderlineid",
-           t."simimeino",
-           t."simrecoveredynanswerid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           t."issimrecoveryatdestruction"
-    FROM dbo."asset" t
-    WHERE ($2 IS NULL OR t."assetid" = $2)
-    ORDER BY t."assetid"
-$$;
 
 -- Silos/Asset_SimpleSearch
 CREATE TYPE dbo."usp_getasset_simplesearch_row" AS ("assetid" integer, "ischeckinphotoreq" boolean, "isinstock" boolean, "salesorderlineid" integer, "hascheckinphoto" boolean, "isdestroyed" boolean, "issimrecoveryatdestruction" boolean, "locationid" integer, "isconveyor" boolean, "isconveyorormoreworkreq" boolean);
@@ -7102,85 +6949,6 @@ END $$;
 -- PickList
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/PickList
-CREATE TYPE dbo."usp_getpicklist_row" AS ("addedtext" text, "confirmedtext" text, "picklistid" integer, "fromlocationid" integer, "tolocationid" integer, "pickdate" date, "lastupdatedtext" text, "picklistref" text, "subtitletext" text, "haspicklistitem" boolean, "pickliststatusname" text, "trafficlightid" integer, "iscancelled" boolean, "stocklocationmovementcount" integer, "fromstocklocationid" integer, "iscomplete" boolean, "notes" text, "tostocklocationid" integer, "vehiclereg" text, "completedtext" text, "picklistitemcount" integer, "abortedtext" text, "cancelledtext" boolean, "isinbound" boolean, "isnotcomplete" boolean, "isoutbound" boolean, "isnotcancelled" boolean, "isaborted" boolean, "isnotaborted" boolean, "isopen" boolean, "fromlocationname" text, "tolocationname" text, "fromstocklocationname" text, "tostocklocationname" text, "islocked" boolean);
-CREATE FUNCTION dbo."usp_getpicklist"("picklistid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getpicklist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedtext",
-           t."confirmedtext",
-           t."picklistid",
-           t."fromlocationid",
-           t."tolocationid",
-           t."pickdate",
-           t."lastupdatedtext",
-           t."picklistref",
-           t."subtitletext",
-           t."haspicklistitem",
-           t."pickliststatusname",
-           t."trafficlightid",
-           t."iscancelled",
-           (SELECT count(*)::int FROM dbo."stocklocationmovement" x WHERE x."picklistid" = t."picklistid"),
-           t."fromstocklocationid",
-           t."iscomplete",
-           t."notes",
-           t."tostocklocationid",
-           t."vehiclereg",
-           t."completedtext",
-           (SELECT count(*)::int FROM dbo."picklistitem" x WHERE x."picklistid" = t."picklistid"),
-           t."abortedtext",
-           t."cancelledtext",
-           t."isinbound",
-           t."isnotcomplete",
-           t."isoutbound",
-           t."isnotcancelled",
-           t."isaborted",
-           t."isnotaborted",
-           t."isopen",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationid"),
-           t."islocked"
-    FROM dbo."picklist" t
-    WHERE ($1 IS NULL OR t."picklistid" = $1)
-    ORDER BY t."picklistid"
-$$;
-
--- Silos/PickList_List
-CREATE TYPE dbo."usp_getpicklist_list_row" AS ("picklistid" integer, "fromlocationid" integer, "fromlocationname" text, "tolocationid" integer, "tolocationname" text, "pickdate" date, "picklistref" text, "trafficlightid" integer, "pickliststatusname" text, "picklistitem_handlingunitcount" integer, "picklistitem_stockcagecount" integer, "filterhandlingunitstocklocationname" text, "filterstockcagestocklocationname" text, "fromstocklocationid" integer, "fromstocklocationname" text, "tostocklocationid" integer, "tostocklocationname" text, "vehiclereg" text, "filterpickliststatusid" integer, "filterdispatchpalletstocklocationname" text, "picklistitem_dispatchpalletcount" integer, "filterdeliverypalletstocklocationname" text, "picklistitem_deliverypalletcount" integer);
-CREATE FUNCTION dbo."usp_getpicklist_list"("fromlocationid" integer DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "picklistref" text DEFAULT NULL, "datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "filterhandlingunitstocklocationname" text DEFAULT NULL, "filterstockcagestocklocationname" text DEFAULT NULL, "fromstocklocationid" integer DEFAULT NULL, "tostocklocationid" integer DEFAULT NULL, "filterpickliststatusid" integer DEFAULT NULL, "filterdispatchpalletstocklocationname" text DEFAULT NULL, "filterdeliverypalletstocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getpicklist_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."picklistid",
-           t."fromlocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
-           t."tolocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
-           t."pickdate",
-           t."picklistref",
-           t."trafficlightid",
-           t."pickliststatusname",
-           t."picklistitem_handlingunitcount",
-           t."picklistitem_stockcagecount",
-           t."filterhandlingunitstocklocationname",
-           t."filterstockcagestocklocationname",
-           t."fromstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationid"),
-           t."tostocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationid"),
-           t."vehiclereg",
-           t."filterpickliststatusid",
-           t."filterdispatchpalletstocklocationname",
-           t."picklistitem_dispatchpalletcount",
-           t."filterdeliverypalletstocklocationname",
-           t."picklistitem_deliverypalletcount"
-    FROM dbo."picklist" t
-    WHERE ($1 IS NULL OR t."fromlocationid" = $1)
-      AND ($2 IS NULL OR t."tolocationid" = $2)
-      AND ($8 IS NULL OR t."fromstocklocationid" = $8)
-      AND ($9 IS NULL OR t."tostocklocationid" = $9)
-    ORDER BY t."picklistid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- PickListItem
 -- ----------------------------------------------------------------------------------------------------
@@ -8363,26 +8131,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetserialnolist_row" LANGUAGE sql STA
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_AssetServiceItem
-CREATE TYPE dbo."usp_getsalesorderline_assetserviceitem_row" AS ("deliverypalletstocklocationid" integer, "isdispatchapproved" boolean, "isprocessinglocked" boolean, "isstocklocationrequiredafterprocessing" boolean, "istransferredordispatchordestructionapproved" boolean, "nextassetserviceitemid" integer, "salesorderid" integer, "salesorderlineid" integer, "salesorderlinetext" text, "stocklayerstocklocationid" integer, "deliverypalletstocklocationname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_assetserviceitem"("salesorderlineid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_assetserviceitem_row" LANGUAGE sql STABLE AS $$
-    SELECT t."deliverypalletstocklocationid",
-           t."isdispatchapproved",
-           t."isprocessinglocked",
-           t."isstocklocationrequiredafterprocessing",
-           t."istransferredordispatchordestructionapproved",
-           t."nextassetserviceitemid",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."salesorderlinetext",
-           t."stocklayerstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_AuditTrail
 CREATE TYPE dbo."usp_getsalesorderline_audittrail_row" AS ("auditname" text, "audittext" text, "salesorderlineid" integer, "assetserviceitemid" integer, "salesorderno" integer, "weighbridgeticketname" text, "assetid" integer, "clientid" integer, "filerefid" integer, "hasfilerefid" integer, "hasdestructioncertificateid" integer, "destructioncertificateid" integer, "hasdropdown" boolean, "shortnotes" text, "hasnotes" boolean, "hassalesorderlinefileid" integer, "salesorderlinefileid" integer, "dispatchorderid" integer, "hasdispatchorderid" integer, "hassalesorderid" integer, "salesorderid" integer, "hasservicecontractid" integer, "servicecontractid" integer, "hasreverserepairchildassetid" integer, "hasreverserepairparentassetid" integer, "reverserepairchildassetid" integer, "reverserepairparentassetid" integer, "hasrepatassetactionid" integer, "repatassetactionid" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_audittrail"("salesorderlineid" integer DEFAULT NULL, "assetid" integer DEFAULT NULL)
@@ -8623,32 +8371,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_checkineditor_row" LANGUAGE sql STABLE 
            t."isgasregulator"
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_CheckedInList
-CREATE TYPE dbo."usp_getsalesorderline_checkedinlist_row" AS ("assetmatchtypename" text, "assetserialno" text, "assettypename" text, "salesorderid" integer, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "assetmodelname" text, "assetstatusname" text, "servicetypename" text, "stocklocationfullname" text, "iscurrentuser" boolean, "isrecent" boolean, "deliverypalletstocklocationname" text, "canbeprocessed" boolean, "isallinstock" boolean, "modelgroupname" text, "compositeownerclientname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_checkedinlist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL, "deliverypalletstocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_checkedinlist_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetserialno",
-           t."assettypename",
-           t."salesorderid",
-           t."salesorderlineid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."trafficlightid",
-           t."assetmodelname",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
-           t."stocklocationfullname",
-           t."iscurrentuser",
-           t."isrecent",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
-           t."canbeprocessed",
-           t."isallinstock",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
-    FROM dbo."salesorderline" t
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -12050,29 +11772,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteDispatchPallet', NULL, '@DispatchPalletStockLocationID=' || coalesce($1::text, 'NULL'));
 END $$;
 
--- Silos/StockLocation_DeliveryPalletCheckIn
-CREATE TYPE dbo."usp_getstocklocation_deliverypalletcheckin_row" AS ("isactive" boolean, "isdeliverypalletcheckedin" boolean, "isdisposalcheckinanddestroy" boolean, "istriagecheckinandprocess" boolean, "salesorderid" integer, "deliverypalletstocklocationid" integer, "deliverypalletstocklocationname" text, "isnotcheckinphotoreq" boolean, "consignmentclientname" text, "isdifferentdeliverypalletlocation" boolean, "userdefaultlocationname" text, "issalesordercheckedin" boolean, "hasnouserdefaultlocation" boolean, "isgasregulatorcheckin" boolean);
-CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletcheckin"("deliverypalletstocklocationid" integer DEFAULT NULL, "deliverypalletstocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_deliverypalletcheckin_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isactive",
-           t."isdeliverypalletcheckedin",
-           t."isdisposalcheckinanddestroy",
-           t."istriagecheckinandprocess",
-           t."salesorderid",
-           t."deliverypalletstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
-           t."isnotcheckinphotoreq",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isdifferentdeliverypalletlocation",
-           t."userdefaultlocationname",
-           t."issalesordercheckedin",
-           t."hasnouserdefaultlocation",
-           t."isgasregulatorcheckin"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."deliverypalletstocklocationid" = $1)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_DeliveryPalletLabel
 CREATE TYPE dbo."usp_getstocklocation_deliverypalletlabel_row" AS ("locationname" text, "originatorclientname" text, "salesorderno" integer, "salesordernotext" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationnotext" text, "stocklocationtypename" text, "consignmentclientname" text);
 CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlabel"("stocklocationid" integer DEFAULT NULL)
@@ -12617,53 +12316,6 @@ RETURNS SETOF dbo."usp_getstocklocationmovement_itemstocklocationlist_row" LANGU
     ORDER BY t."stocklocationmovementid"
 $$;
 
--- Silos/StockLocationMovement_List
-CREATE TYPE dbo."usp_getstocklocationmovement_list_row" AS ("fromhandlingunitstocklocationname" text, "fromlocationname" text, "fromstocklocationstocklocationname" text, "haspicklistid" integer, "itemstocklocationid" integer, "movementid" integer, "movementtypename" text, "picklistid" integer, "tohandlingunitstocklocationname" text, "tolocationname" text, "tostocklocationstocklocationname" text, "itemstocklocationname" text, "hasstocktakeid" integer, "picklistref" text, "stocktakeid" integer, "stocktakeref" text, "addedbyuid" integer, "addedbyuserinitials" text, "addeddatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "dispatchorderid" integer, "dispatchorderno" integer, "fromlocationid" integer, "fromstocklocationstocklocationid" integer, "isdeliverypallet" boolean, "isdispatchpallet" boolean, "ishandlingunit" boolean, "isinternal" boolean, "isstockcage" boolean, "itemstocklocationtypeid" integer, "itemstocklocationtypename" text, "movementtypeid" integer, "stockcageownerclientid" integer, "stockcageownerclientname" text, "tolocationid" integer, "tostocklocationstocklocationid" integer, "salesorderid" integer, "hasdropdown" boolean);
-CREATE FUNCTION dbo."usp_getstocklocationmovement_list"("fromhandlingunitstocklocationname" text DEFAULT NULL, "tohandlingunitstocklocationname" text DEFAULT NULL, "itemstocklocationname" text DEFAULT NULL, "picklistref" text DEFAULT NULL, "stocktakeref" text DEFAULT NULL, "addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "fromstocklocationstocklocationid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "itemstocklocationtypeid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "tostocklocationstocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocationmovement_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."fromhandlingunitstocklocationname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationstocklocationid"),
-           t."haspicklistid",
-           t."itemstocklocationid",
-           t."movementid",
-           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
-           t."picklistid",
-           t."tohandlingunitstocklocationname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationstocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
-           t."hasstocktakeid",
-           t."picklistref",
-           t."stocktakeid",
-           t."stocktakeref",
-           t."addedbyuid",
-           t."addedbyuserinitials",
-           t."addeddatetime",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatchorderid",
-           t."dispatchorderno",
-           t."fromlocationid",
-           t."fromstocklocationstocklocationid",
-           t."isdeliverypallet",
-           t."isdispatchpallet",
-           t."ishandlingunit",
-           t."isinternal",
-           t."isstockcage",
-           t."itemstocklocationtypeid",
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."itemstocklocationtypeid"),
-           t."movementtypeid",
-           t."stockcageownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
-           t."tolocationid",
-           t."tostocklocationstocklocationid",
-           t."salesorderid",
-           t."hasdropdown"
-    FROM dbo."stocklocationmovement" t
-    ORDER BY t."stocklocationmovementid"
-$$;
-
 -- Silos/StockLocationMovement_PickListList
 CREATE TYPE dbo."usp_getstocklocationmovement_picklistlist_row" AS ("addedtext" text, "fromlocationname" text, "fromstocklocationstocklocationname" text, "itemstocklocationname" text, "movementid" integer, "movementtypename" text, "picklistid" integer, "tolocationname" text, "tostocklocationstocklocationname" text);
 CREATE FUNCTION dbo."usp_getstocklocationmovement_picklistlist"("picklistid" integer DEFAULT NULL)
@@ -12936,51 +12588,6 @@ RETURNS SETOF dbo."usp_getstocktakeasset_row" LANGUAGE sql STABLE AS $$
            t."isgasregulator"
     FROM dbo."stocktakeasset" t
     WHERE ($1 IS NULL OR t."stocktakeassetid" = $1)
-    ORDER BY t."stocktakeassetid"
-$$;
-
--- Silos/StocktakeAsset_FullList
-CREATE TYPE dbo."usp_getstocktakeasset_fulllist_row" AS ("addeddatetime" timestamp, "assetid" integer, "assetserialno" text, "compositestocktakeassetid" integer, "iscurrentuser" boolean, "isrecent" boolean, "stocktakeassetid" integer, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "stocktakeid" integer, "addedbyuserinitials" text, "assetmodelname" text, "assettypename" text, "consignmentclientname" text, "resortstocklayerstocklocationfullname" text, "hasnoresort" boolean, "hasresort" boolean, "expectedstocklayerstocklocationfullname" text, "stocktakeitemstatusid" integer, "filerefid" integer, "hasfilerefid" integer, "compositeownerclientname" text, "servicecontractname" text, "stocklocationid" integer, "stocktakestocklocationname" text, "dispatchorderno" integer, "isresortedtodispatchpallet" boolean, "isexpectedindispatchpallet" boolean, "isdispatchpallet" boolean, "isnotdispatchpallet" boolean, "isnotexpectedindispatchpallet" boolean, "isnotresortedtodispatchpallet" boolean, "expectedstocklocationid" integer, "resortstocklocationid" integer, "tempstocklocationfullname" text, "tempstocklocationid" integer);
-CREATE FUNCTION dbo."usp_getstocktakeasset_fulllist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, "stocktakeitemstatusid" integer DEFAULT NULL, "stocktakestocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakeasset_fulllist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addeddatetime",
-           t."assetid",
-           t."assetserialno",
-           t."compositestocktakeassetid",
-           t."iscurrentuser",
-           t."isrecent",
-           t."stocktakeassetid",
-           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
-           t."stocktakestocklocationid",
-           t."trafficlightid",
-           t."stocktakeid",
-           t."addedbyuserinitials",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."resortstocklayerstocklocationfullname",
-           t."hasnoresort",
-           t."hasresort",
-           t."expectedstocklayerstocklocationfullname",
-           t."stocktakeitemstatusid",
-           t."filerefid",
-           t."hasfilerefid",
-           t."compositeownerclientname",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocktakestocklocationid"),
-           t."dispatchorderno",
-           t."isresortedtodispatchpallet",
-           t."isexpectedindispatchpallet",
-           t."isdispatchpallet",
-           t."isnotdispatchpallet",
-           t."isnotexpectedindispatchpallet",
-           t."isnotresortedtodispatchpallet",
-           t."expectedstocklocationid",
-           t."resortstocklocationid",
-           t."tempstocklocationfullname",
-           t."tempstocklocationid"
-    FROM dbo."stocktakeasset" t
     ORDER BY t."stocktakeassetid"
 $$;
 
@@ -13275,35 +12882,6 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_simplelist_row" LANGUAGE sql ST
            t."isstockcageassetwithresort"
     FROM dbo."stocktakestocklocation" t
     WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
-      AND ($2 IS NULL OR t."stocktakeid" = $2)
-    ORDER BY t."stocktakestocklocationid"
-$$;
-
--- Silos/StocktakeStockLocation_StockCageList
-CREATE TYPE dbo."usp_getstocktakestocklocation_stockcagelist_row" AS ("completedbyuserinitials" text, "completeddatetime" timestamp, "expectedcount" integer, "isnotcomplete" boolean, "missingcount" integer, "originalcount" integer, "pendingcount" integer, "stocklocationname" text, "stocktakeid" integer, "stocktakestatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "unexpectedcount" integer, "tempstockcagestocklocationid" integer, "tempstockcagestocklocationname" text, "locationname" text, "parentstocklocationfullname" text, "foundinassetauditcount" integer, "stocklocationid" integer);
-CREATE FUNCTION dbo."usp_getstocktakestocklocation_stockcagelist"("stocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakestocklocation_stockcagelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."completedbyuserinitials",
-           t."completeddatetime",
-           t."expectedcount",
-           t."isnotcomplete",
-           t."missingcount",
-           t."originalcount",
-           t."pendingcount",
-           t."stocklocationname",
-           t."stocktakeid",
-           t."stocktakestatusname",
-           t."stocktakestocklocationid",
-           t."trafficlightid",
-           t."unexpectedcount",
-           t."tempstockcagestocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tempstockcagestocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."parentstocklocationfullname",
-           t."foundinassetauditcount",
-           t."stocklocationid"
-    FROM dbo."stocktakestocklocation" t
-    WHERE ($1 IS NULL OR upper(t."stocklocationname") = upper($1))
       AND ($2 IS NULL OR t."stocktakeid" = $2)
     ORDER BY t."stocktakestocklocationid"
 $$;
