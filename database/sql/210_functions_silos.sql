@@ -12042,18 +12042,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_Overnight', NULL, NULL);
 END $$;
 
--- Silos/StockLocation_StockCage
-CREATE FUNCTION dbo."usp_savestocklocation_stockcage"("isactive" boolean DEFAULT NULL, "layercount" integer DEFAULT NULL, INOUT "stocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."stocklocation" AS t ("isactive", "layercount") VALUES (coalesce($1, false), $2) RETURNING t."stocklocationid" INTO "usp_savestocklocation_stockcage"."stocklocationid";
-    ELSE
-        UPDATE dbo."stocklocation" AS t SET "isactive" = coalesce($1, false), "layercount" = $2 WHERE t."stocklocationid" = $3;
-    END IF;
-END $$;
-
 -- Silos/StockLocation_StockCageCount
 CREATE TYPE dbo."usp_getstocklocation_stockcagecount_row" AS ("locationid" integer, "stockcagecount" integer, "stockcageservicecontractid" integer, "isstockcageforeignasset" boolean, "consignmentclientid" integer, "isinternal" boolean, "stockcageassetmodelid" integer, "stockcageassetstatusid" integer, "stockcagefailurecategoryid" integer, "stockcagemodelgroupid" integer, "assettypeid" integer, "isstockcagerepatriation" boolean, "stockcageownerclientid" integer, "stockcagereturnreasonid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_stockcagecount"("locationid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL)
@@ -12885,18 +12873,6 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_simplelist_row" LANGUAGE sql ST
       AND ($2 IS NULL OR t."stocktakeid" = $2)
     ORDER BY t."stocktakestocklocationid"
 $$;
-
--- Silos/StocktakeStockLocation_StockLocation
-CREATE FUNCTION dbo."usp_savestocktakestocklocation_stocklocation"("stocklocationid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, INOUT "stocktakestocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."stocktakestocklocation" AS t ("stocklocationid", "stocktakeid") VALUES ($1, $2) RETURNING t."stocktakestocklocationid" INTO "usp_savestocktakestocklocation_stocklocation"."stocktakestocklocationid";
-    ELSE
-        UPDATE dbo."stocktakestocklocation" AS t SET "stocklocationid" = $1, "stocktakeid" = $2 WHERE t."stocktakestocklocationid" = $3;
-    END IF;
-END $$;
 
 -- Silos/StocktakeStockLocation_StockLocationList
 CREATE TYPE dbo."usp_getstocktakestocklocation_stocklocationlist_row" AS ("completedbyuserinitials" text, "completeddatetime" timestamp, "expectedcount" integer, "isnotcomplete" boolean, "missingcount" integer, "originalcount" integer, "pendingcount" integer, "stocklocationid" integer, "stocktakeid" integer, "stocktakestatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "unexpectedcount" integer, "expectedindifferenthucount" integer, "expectedinunexpectedhucount" integer, "missingfromunexpectedhucount" integer, "missinginmissinghucount" integer, "pendinginunexpectedhucount" integer, "pendinginpendinghucount" integer);

@@ -90,6 +90,30 @@ BEGIN
     usp_ProcessStockLocation_AddStockCage.stockcagestocklocationid := v_id;
 END $$;
 
+-- A cage's active flag and number of layers: layers are added, or empty ones removed, to match.
+CREATE FUNCTION dbo.usp_SaveStockLocation_StockCage(isactive boolean DEFAULT NULL, layercount integer DEFAULT NULL, INOUT stocklocationid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF coalesce($2, 0) < 1 THEN
+        RAISE EXCEPTION '*A Stock Cage needs at least one layer';
+    END IF;
+    IF EXISTS (SELECT 1 FROM dbo.asset a JOIN dbo.stocklocation l ON l.stocklocationid = a.stocklayerstocklocationid
+               WHERE l.parentstocklocationid = $3 AND l.stocklocationtypeid = 4 AND l.stocklocationno > $2 AND a.isinstock) THEN
+        RAISE EXCEPTION '*The Stock Cage holds assets above layer %', $2;
+    END IF;
+    DELETE FROM dbo.stocklocation l WHERE l.parentstocklocationid = $3 AND l.stocklocationtypeid = 4 AND l.stocklocationno > $2;
+    INSERT INTO dbo.stocklocation (stocklocationtypeid, stocklocationno, parentstocklocationid, stockcagestocklocationid, locationid,
+            isactive, assetcount, stocklocationstatusid)
+    SELECT 4, n, c.stocklocationid, c.stocklocationid, c.locationid, true, 0, 4 FROM dbo.stocklocation c, generate_series(1, $2) n
+    WHERE c.stocklocationid = $3 AND NOT EXISTS (SELECT 1 FROM dbo.stocklocation l WHERE l.parentstocklocationid = c.stocklocationid
+        AND l.stocklocationtypeid = 4 AND l.stocklocationno = n);
+    UPDATE dbo.stocklocation c SET isactive = coalesce($1, false), isnotactive = NOT coalesce($1, false), layercount = $2
+    WHERE c.stocklocationid = $3 AND c.stocklocationtypeid = 3;
+    IF NOT FOUND THEN
+        RAISE EXCEPTION '*Stock Cage % does not exist', $3;
+    END IF;
+END $$;
+
 -- Check-in's new cage for an asset that no suggested cage fits: the cage takes the asset's attributes.
 CREATE FUNCTION dbo.usp_ProcessStockLocation_GenerateStockCage(assetid integer DEFAULT NULL, assetmatchtypeid integer DEFAULT NULL,
         assetmodelid integer DEFAULT NULL, assettypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL,

@@ -9,7 +9,8 @@ RETURNS void LANGUAGE plpgsql AS $$
 DECLARE l record; v_cage integer; v_layer integer; v_old integer; v_oldcage integer;
 BEGIN
     FOR l IN SELECT x.* FROM dbo.salesorderline x
-             WHERE (x.salesorderlineid = $1 OR x.assetid = $4 OR x.salesorderid = $6 OR x.dispatchorderid = $3)
+             WHERE (x.salesorderlineid = $1 OR x.assetid = $4 OR x.salesorderid = $6 OR x.dispatchorderid = $3
+                    OR coalesce($1, $3, $4, $6) IS NULL) -- no line named (the overnight job): every line
                AND x.checkedindate IS NOT NULL LOOP
         v_cage := dbo.stocklocation_stockcageid(l.stockcagestocklocationname);
         SELECT s.stocklocationid INTO v_layer FROM dbo.stocklocation s
@@ -55,7 +56,9 @@ CREATE FUNCTION dbo.usp_ProcessSalesOrder_CalcTotals(salesorderid integer DEFAUL
         prevstockcagestocklocationid integer DEFAULT NULL, salesorderloadid integer DEFAULT NULL, isupdated boolean DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
-    PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderid => $1, dispatchorderid => $2);
+    IF coalesce($1, $2) IS NOT NULL THEN
+        PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderid => $1, dispatchorderid => $2);
+    END IF;
     IF $3 IS NOT NULL THEN PERFORM dbo.stocklocation_calctotals($3); END IF;
     UPDATE dbo.stocklocation s SET salesorderlinecount = (SELECT count(*)::int FROM dbo.salesorderline x
         WHERE x.deliverypalletstocklocationid = s.stocklocationid)

@@ -53,6 +53,31 @@ BEGIN
     PERFORM dbo.usp_ProcessStocktake_CalcTotals($1);
 END $$;
 
+-- Puts a warehouse place on a stocktake; the stock items standing in it are expected there (Pending).
+CREATE FUNCTION dbo.usp_SaveStocktakeStockLocation_StockLocation(stocklocationid integer DEFAULT NULL, stocktakeid integer DEFAULT NULL,
+        INOUT stocktakestocklocationid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.stocktake_open($2);
+    IF EXISTS (SELECT 1 FROM dbo.stocktakestocklocation s WHERE s.stocktakeid = $2 AND s.stocklocationid = $1) THEN
+        RAISE EXCEPTION '*This Stock Location is already on the Stocktake';
+    END IF;
+    INSERT INTO dbo.stocktakestocklocation AS s (stocktakeid, stocklocationid, stocklocationname, locationid, stocktaketypeid,
+            isnotcomplete, isnotcompleteorcancelled)
+    SELECT $2, p.stocklocationid, p.stocklocationname, p.locationid, (SELECT t.stocktaketypeid FROM dbo.stocktake t WHERE t.stocktakeid = $2), true, true
+    FROM dbo.stocklocation p WHERE p.stocklocationid = $1
+    RETURNING s.stocktakestocklocationid INTO usp_SaveStocktakeStockLocation_StockLocation.stocktakestocklocationid;
+    IF usp_SaveStocktakeStockLocation_StockLocation.stocktakestocklocationid IS NULL THEN
+        RAISE EXCEPTION '*Stock Location % does not exist', $1;
+    END IF;
+    INSERT INTO dbo.stocktakeitem (stocktakestocklocationid, stocktakeid, stocklocationname, stocktakeitemstatusid, isstockcage,
+            ishandlingunit, isdispatchpallet, isnotdeliverypallet)
+    SELECT usp_SaveStocktakeStockLocation_StockLocation.stocktakestocklocationid, $2, i.stocklocationname, 6, i.stocklocationtypeid = 3,
+           i.stocklocationtypeid = 7, i.stocklocationtypeid = 8, i.stocklocationtypeid <> 2
+    FROM dbo.stocklocation i WHERE i.parentstocklocationid = $1 AND i.stocklocationtypeid IN (2, 3, 7, 8);
+    PERFORM dbo.usp_ProcessStocktake_CalcTotals($2);
+END $$;
+
 -- An asset scanned in a cage of the stocktake: Expected if it was pending there, else Unexpected (and, with
 -- a re-sort cage and layer, it is put there).
 CREATE FUNCTION dbo.usp_SaveStocktakeAsset(assetid integer DEFAULT NULL, assetmodelid integer DEFAULT NULL, assetserialno text DEFAULT NULL,
@@ -116,9 +141,14 @@ BEGIN
         RAISE EXCEPTION '*Stock item ''%'' does not exist', $1;
     END IF;
     IF coalesce($2, 0) = 0 THEN
-        IF EXISTS (SELECT 1 FROM dbo.stocktakeitem i WHERE i.stocktakestocklocationid = $3 AND upper(i.stocklocationname) = upper(s.stocklocationname)) THEN
+        SELECT i.stocktakeitemid INTO usp_SaveStocktakeItem.stocktakeitemid FROM dbo.stocktakeitem i
+        WHERE i.stocktakestocklocationid = $3 AND upper(i.stocklocationname) = upper(s.stocklocationname);
+        IF usp_SaveStocktakeItem.stocktakeitemid IS NOT NULL
+           AND (SELECT i.stocktakeitemstatusid FROM dbo.stocktakeitem i WHERE i.stocktakeitemid = usp_SaveStocktakeItem.stocktakeitemid) <> 6 THEN
             RAISE EXCEPTION '*''%'' has been scanned already', s.stocklocationname;
         END IF;
+    END IF;
+    IF usp_SaveStocktakeItem.stocktakeitemid IS NULL THEN
         INSERT INTO dbo.stocktakeitem AS i (stocktakestocklocationid, stocktakeid) VALUES ($3, l.stocktakeid)
         RETURNING i.stocktakeitemid INTO usp_SaveStocktakeItem.stocktakeitemid;
     END IF;
