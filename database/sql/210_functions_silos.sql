@@ -2238,20 +2238,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetType', "usp_processclientassettype"."clientassettypeid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientAssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@ClientID=' || coalesce($3::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($4::text, 'NULL'));
 END $$;
 
--- Silos/ClientAssetType_List
-CREATE TYPE dbo."usp_getclientassettype_list_row" AS ("assettypeid" integer, "assettypename" text, "clientassettypeid" integer, "clientid" integer, "lastupdatedtext" text, "isselected" boolean);
-CREATE FUNCTION dbo."usp_getclientassettype_list"()
-RETURNS SETOF dbo."usp_getclientassettype_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientassettypeid",
-           t."clientid",
-           t."lastupdatedtext",
-           t."isselected"
-    FROM dbo."clientassettype" t
-    ORDER BY t."clientassettypeid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientBadgeLabel
 -- ----------------------------------------------------------------------------------------------------
@@ -4922,14 +4908,6 @@ RETURNS SETOF dbo."usp_getdispatchload_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."dispatchloadid" = $1)
     ORDER BY t."dispatchloadid"
 $$;
-
--- Silos/DispatchLoad
-CREATE FUNCTION dbo."usp_savedispatchload"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."dispatchload" DEFAULT VALUES;
-END $$;
 
 -- Silos/DispatchLoad_SimpleList
 CREATE TYPE dbo."usp_getdispatchload_simplelist_row" AS ("dispatchloadid" integer, "dispatchloadnotext" text, "isallopen" boolean);
@@ -7742,14 +7720,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_TriageConsignmentReportSent', "usp_processsalesorder_triageconsignmentreportsent"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrder_TriageOriginatorReportSent
-CREATE FUNCTION dbo."usp_processsalesorder_triageoriginatorreportsent"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_TriageOriginatorReportSent', NULL, NULL);
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderAssetType
 -- ----------------------------------------------------------------------------------------------------
@@ -7863,22 +7833,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine
-CREATE FUNCTION dbo."usp_savesalesorderline"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."salesorderline" DEFAULT VALUES;
-END $$;
-
--- Silos/SalesOrderLine
-CREATE FUNCTION dbo."usp_deletesalesorderline"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    NULL;  -- nothing the tables hold matches its parameters
-END $$;
 
 -- Silos/SalesOrderLine_AdditionalAsset_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_additionalasset_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
@@ -10478,18 +10432,6 @@ RETURNS SETOF dbo."usp_getsalesorderload_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."salesorderloadid"
 $$;
 
--- Silos/SalesOrderLoad
-CREATE FUNCTION dbo."usp_savesalesorderload"("drivername" text DEFAULT NULL, "haulierbookingref" text DEFAULT NULL, "haulierid" integer DEFAULT NULL, "loadtypeid" integer DEFAULT NULL, "notes" text DEFAULT NULL, INOUT "salesorderloadid" integer DEFAULT NULL, "vehiclereg" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $6 IS NULL OR $6 = 0 THEN
-        INSERT INTO dbo."salesorderload" AS t ("drivername", "haulierbookingref", "haulierid", "loadtypeid", "notes", "vehiclereg") VALUES ($1, $2, $3, $4, $5, $7) RETURNING t."salesorderloadid" INTO "usp_savesalesorderload"."salesorderloadid";
-    ELSE
-        UPDATE dbo."salesorderload" AS t SET "drivername" = $1, "haulierbookingref" = $2, "haulierid" = $3, "loadtypeid" = $4, "notes" = $5, "vehiclereg" = $7 WHERE t."salesorderloadid" = $6;
-    END IF;
-END $$;
-
 -- Silos/SalesOrderLoad_Cancel
 CREATE FUNCTION dbo."usp_processsalesorderload_cancel"("salesorderloadid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -11495,14 +11437,6 @@ LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo."stocklocation" AS t ("consignmentclientid", "layercount", "locationid", "isinternal", "isstockcageforeignasset", "stockcageassetmodelid", "stockcageassetstatusid", "stockcagefailurecategoryid", "stockcagemodelgroupid", "stockcageservicecontractid", "stockcagestocklocationid", "parentstocklocationname", "assettypeid", "isstockcagerepatriation", "stockcageownerclientid", "stockcagereturnreasonid") VALUES ($1, $2, $3, coalesce($4, false), coalesce($5, false), $6, $7, $8, $9, $10, $11, $12, $13, coalesce($14, false), $15, $16);
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AddStockCage', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@IsInternal=' || coalesce($4::text, 'NULL') || ', ' || '@IsStockCageForeignAsset=' || coalesce($5::text, 'NULL') || ', ' || '@StockCageAssetModelID=' || coalesce($6::text, 'NULL') || ', ' || '@StockCageAssetStatusID=' || coalesce($7::text, 'NULL') || ', ' || '@StockCageFailureCategoryID=' || coalesce($8::text, 'NULL') || ', ' || '@StockCageModelGroupID=' || coalesce($9::text, 'NULL') || ', ' || '@StockCageServiceContractID=' || coalesce($10::text, 'NULL') || ', ' || '@StockCageStockLocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($12::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($13::text, 'NULL') || ', ' || '@IsStockCageRepatriation=' || coalesce($14::text, 'NULL') || ', ' || '@StockCageOwnerClientID=' || coalesce($15::text, 'NULL') || ', ' || '@StockCageReturnReasonID=' || coalesce($16::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_AssignAllDispatchPalletDispatchLoadID
-CREATE FUNCTION dbo."usp_processstocklocation_assignalldispatchpalletdispatchloadid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AssignAllDispatchPalletDispatchLoadID', NULL, NULL);
 END $$;
 
 -- Silos/StockLocation_BatchAddHandlingUnit
@@ -13504,71 +13438,9 @@ END $$;
 -- UndoDispatchApprovalImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/UndoDispatchApprovalImport_Delete
-CREATE FUNCTION dbo."usp_processundodispatchapprovalimport_delete"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."undodispatchapprovalimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."dispatchorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApprovalImport_Delete', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/UndoDispatchApprovalImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processundodispatchapprovalimport_deleteinvalid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    NULL;  -- nothing the tables hold matches its parameters
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApprovalImport_DeleteInvalid', NULL, NULL);
-END $$;
-
--- Silos/UndoDispatchApprovalImport_Validate
-CREATE FUNCTION dbo."usp_processundodispatchapprovalimport_validate"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApprovalImport_Validate', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- UndoDispatchApproval
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/UndoDispatchApproval_Commit
-CREATE FUNCTION dbo."usp_processundodispatchapproval_commit"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApproval_Commit', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/UndoDispatchApproval_InvalidImport
-CREATE TYPE dbo."usp_getundodispatchapproval_invalidimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text, "undodispatchapprovalimportid" integer);
-CREATE FUNCTION dbo."usp_getundodispatchapproval_invalidimport"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getundodispatchapproval_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."dispatchorderid",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage",
-           t."undodispatchapprovalimportid"
-    FROM dbo."undodispatchapproval" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
-    ORDER BY t."undodispatchapprovalid"
-$$;
-
--- Silos/UndoDispatchApproval_ValidImport
-CREATE TYPE dbo."usp_getundodispatchapproval_validimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "rowno" integer, "undodispatchapprovalimportid" integer);
-CREATE FUNCTION dbo."usp_getundodispatchapproval_validimport"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getundodispatchapproval_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."dispatchorderid",
-           t."rowno",
-           t."undodispatchapprovalimportid"
-    FROM dbo."undodispatchapproval" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
-    ORDER BY t."undodispatchapprovalid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- UndoRepatAssetActionImport
