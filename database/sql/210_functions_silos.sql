@@ -2101,67 +2101,6 @@ $$;
 -- ClientAssetImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientAssetImport_TorviNo_Commit
-CREATE FUNCTION dbo."usp_processclientassetimport_torvino_commit"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_Commit', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_TorviNo_Delete
-CREATE FUNCTION dbo."usp_processclientassetimport_torvino_delete"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_Delete', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_TorviNo_DeleteInvalid
-CREATE FUNCTION dbo."usp_processclientassetimport_torvino_deleteinvalid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_DeleteInvalid', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_TorviNo_InvalidImport
-CREATE TYPE dbo."usp_getclientassetimport_torvino_invalidimport_row" AS ("assettype" text, "errormessage" text, "importid" integer, "rowno" integer, "serialnumber" text, "shorterrormessage" text);
-CREATE FUNCTION dbo."usp_getclientassetimport_torvino_invalidimport"()
-RETURNS SETOF dbo."usp_getclientassetimport_torvino_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettype",
-           t."errormessage",
-           t."importid",
-           t."rowno",
-           t."serialnumber",
-           t."shorterrormessage"
-    FROM dbo."clientassetimport" t
-    ORDER BY t."clientassetimportid"
-$$;
-
--- Silos/ClientAssetImport_TorviNo_ValidImport
-CREATE TYPE dbo."usp_getclientassetimport_torvino_validimport_row" AS ("assettype" text, "importid" integer, "rowno" integer, "serialnumber" text, "isadd" boolean, "isupdate" boolean, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getclientassetimport_torvino_validimport"()
-RETURNS SETOF dbo."usp_getclientassetimport_torvino_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettype",
-           t."importid",
-           t."rowno",
-           t."serialnumber",
-           t."isadd",
-           t."isupdate",
-           t."trafficlightid"
-    FROM dbo."clientassetimport" t
-    ORDER BY t."clientassetimportid"
-$$;
-
--- Silos/ClientAssetImport_TorviNo_Validate
-CREATE FUNCTION dbo."usp_processclientassetimport_torvino_validate"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_Validate', NULL, NULL);
-END $$;
-
 -- Silos/ClientAssetImport_ValbeTro_Commit
 CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_commit"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -3631,71 +3570,9 @@ BEGIN
     DELETE FROM dbo."clientsimimei" t WHERE t."clientsimimeiid" = $1;
 END $$;
 
--- Silos/ClientSIMIMEI_Commit
-CREATE FUNCTION dbo."usp_processclientsimimei_commit"("clientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEI_Commit', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ClientSIMIMEI_InvalidImport
-CREATE TYPE dbo."usp_getclientsimimei_invalidimport_row" AS ("clientid" integer, "clientsimimeiimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text, "simimeino" text);
-CREATE FUNCTION dbo."usp_getclientsimimei_invalidimport"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientsimimei_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientsimimeiimportid",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage",
-           t."simimeino"
-    FROM dbo."clientsimimei" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."clientsimimeiid"
-$$;
-
--- Silos/ClientSIMIMEI_ValidImport
-CREATE TYPE dbo."usp_getclientsimimei_validimport_row" AS ("clientid" integer, "clientsimimeiimportid" integer, "rowno" integer, "simimeino" text);
-CREATE FUNCTION dbo."usp_getclientsimimei_validimport"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientsimimei_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientsimimeiimportid",
-           t."rowno",
-           t."simimeino"
-    FROM dbo."clientsimimei" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."clientsimimeiid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientSIMIMEIImport
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientSIMIMEIImport_Delete
-CREATE FUNCTION dbo."usp_processclientsimimeiimport_delete"("clientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."clientsimimeiimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."clientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEIImport_Delete', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ClientSIMIMEIImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processclientsimimeiimport_deleteinvalid"("clientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."clientsimimeiimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."clientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEIImport_DeleteInvalid', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ClientSIMIMEIImport_Validate
-CREATE FUNCTION dbo."usp_processclientsimimeiimport_validate"("clientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEIImport_Validate', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientType
@@ -10575,14 +10452,6 @@ BEGIN
 END $$;
 
 -- Silos/SalesOrderTransferLine_Add
-CREATE FUNCTION dbo."usp_processsalesordertransferline_commit"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_Commit', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLine_Add
 CREATE FUNCTION dbo."usp_processsalesordertransferline_delete"("salesorderid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -10608,23 +10477,6 @@ BEGIN
     INSERT INTO dbo."salesordertransferline" AS t ("assetmodelid", "assetserialno", "assettypeid", "consignmentclientid", "currentsalesorderid", "currentservicecontractid", "filterassetstatusid", "locationid", "manufacturerid", "salesorderid", "criticalfailurecategoryid") VALUES ($1, $2, $3, $4, $5, $6, $7, $8, $9, $10, $12);
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_AddAllServiceContract', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($4::text, 'NULL') || ', ' || '@CurrentSalesOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@CurrentServiceContractID=' || coalesce($6::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($11::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($12::text, 'NULL'));
 END $$;
-
--- Silos/SalesOrderTransferLine_InvalidImport
-CREATE TYPE dbo."usp_getsalesordertransferline_invalidimport_row" AS ("assetserialno" text, "assettypename" text, "errormessage" text, "rowno" integer, "salesorderid" integer, "shorterrormessage" text, "importtransferorderlineid" integer, "servicecontractname" text);
-CREATE FUNCTION dbo."usp_getsalesordertransferline_invalidimport"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesordertransferline_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."errormessage",
-           t."rowno",
-           t."salesorderid",
-           t."shorterrormessage",
-           t."importtransferorderlineid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
-    FROM dbo."salesordertransferline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesordertransferlineid"
-$$;
 
 -- Silos/SalesOrderTransferLine_List
 CREATE TYPE dbo."usp_getsalesordertransferline_list_row" AS ("assettype" text, "breakdescription" text, "id" integer, "importid" integer, "linecreatedby" text, "linecreateddate" date, "linemodifiedby" text, "linemodifieddate" date, "newassetlifeenddate" date, "newassetowner" text, "newassetstocklocation" text, "newassetstocklocationcategory" text, "newservicecontract" text, "serialno" text, "systemstatus" text, "canblankbreakdescription" boolean, "canblanknewassetlifeenddate" boolean, "canblanknewassetowner" boolean, "canblanknewassetstocklocation" boolean, "canblanknewassetstocklocationcategory" boolean, "canblanknewservicecontract" boolean, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "manufacturername" text, "ownerclientname" text, "salesorderid" integer, "salesorderno" integer, "salesordertransferlineid" integer, "servicecontractid" integer, "transferfromsalesorderlineid" integer, "assettypeid" integer, "assetid" integer, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "hastransfertoservicecontract" boolean, "assetmodelid" integer, "suggestedownerclientid" integer, "stocklayerstocklocationfullname" text, "suggestedownerclientname" text, "transfertoservicecontractname" text);
@@ -10687,42 +10539,9 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_ServiceContractID', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderTransferLineCount=' || coalesce($2::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrderTransferLine_ValidImport
-CREATE FUNCTION dbo."usp_getsalesordertransferline_validimport"()
-RETURNS SETOF dbo."salesordertransferline" LANGUAGE sql STABLE AS $$
-    SELECT t.* FROM dbo."salesordertransferline" t
-    ORDER BY t."salesordertransferlineid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderTransferLineImport
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/SalesOrderTransferLineImport_Delete
-CREATE FUNCTION dbo."usp_processsalesordertransferlineimport_delete"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesordertransferlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLineImport_Delete', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLineImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processsalesordertransferlineimport_deleteinvalid"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesordertransferlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLineImport_DeleteInvalid', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLineImport_Validate
-CREATE FUNCTION dbo."usp_processsalesordertransferlineimport_validate"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLineImport_Validate', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderType
@@ -11066,59 +10885,9 @@ END $$;
 -- ServiceContractItemImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ServiceContractItemImport_Delete
-CREATE FUNCTION dbo."usp_processservicecontractitemimport_delete"("servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."servicecontractitemimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."servicecontractid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItemImport_Delete', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ServiceContractItemImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processservicecontractitemimport_deleteinvalid"("servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."servicecontractitemimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."servicecontractid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItemImport_DeleteInvalid', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ServiceContractItemImport_Validate
-CREATE FUNCTION dbo."usp_processservicecontractitemimport_validate"("servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItemImport_Validate', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ServiceContractItem
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ServiceContractItem_Commit
-CREATE FUNCTION dbo."usp_processservicecontractitem_commit"("isremove" boolean DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItem_Commit', NULL, '@IsRemove=' || coalesce($1::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/ServiceContractItem_InvalidImport
-CREATE TYPE dbo."usp_getservicecontractitem_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "importitemid" integer, "rowno" integer, "servicecontractid" integer, "shorterrormessage" text, "assettypename" text);
-CREATE FUNCTION dbo."usp_getservicecontractitem_invalidimport"("servicecontractid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontractitem_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."errormessage",
-           t."importitemid",
-           t."rowno",
-           t."servicecontractid",
-           t."shorterrormessage",
-           t."assettypename"
-    FROM dbo."servicecontractitem" t
-    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
-    ORDER BY t."servicecontractitemid"
-$$;
 
 -- Silos/ServiceContractItem_List
 CREATE TYPE dbo."usp_getservicecontractitem_list_row" AS ("assetserialno" text, "servicecontractid" integer, "servicecontractitemid" integer, "addedtext" text, "removedtext" text, "isactive" boolean, "isnotactive" boolean, "assettypename" text);
@@ -11131,20 +10900,6 @@ RETURNS SETOF dbo."usp_getservicecontractitem_list_row" LANGUAGE sql STABLE AS $
            t."removedtext",
            t."isactive",
            t."isnotactive",
-           t."assettypename"
-    FROM dbo."servicecontractitem" t
-    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
-    ORDER BY t."servicecontractitemid"
-$$;
-
--- Silos/ServiceContractItem_ValidImport
-CREATE TYPE dbo."usp_getservicecontractitem_validimport_row" AS ("assetserialno" text, "importitemid" integer, "rowno" integer, "servicecontractid" integer, "assettypename" text);
-CREATE FUNCTION dbo."usp_getservicecontractitem_validimport"("servicecontractid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontractitem_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."importitemid",
-           t."rowno",
-           t."servicecontractid",
            t."assettypename"
     FROM dbo."servicecontractitem" t
     WHERE ($1 IS NULL OR t."servicecontractid" = $1)
@@ -13446,73 +13201,9 @@ END $$;
 -- UndoRepatAssetActionImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/UndoRepatAssetActionImport_Delete
-CREATE FUNCTION dbo."usp_processundorepatassetactionimport_delete"("ownerclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."undorepatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."ownerclientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetActionImport_Delete', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/UndoRepatAssetActionImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processundorepatassetactionimport_deleteinvalid"("ownerclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."undorepatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."ownerclientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetActionImport_DeleteInvalid', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/UndoRepatAssetActionImport_Validate
-CREATE FUNCTION dbo."usp_processundorepatassetactionimport_validate"("ownerclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetActionImport_Validate', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- UndoRepatAssetAction
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/UndoRepatAssetAction_Commit
-CREATE FUNCTION dbo."usp_processundorepatassetaction_commit"("ownerclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetAction_Commit', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/UndoRepatAssetAction_InvalidImport
-CREATE TYPE dbo."usp_getundorepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "ownerclientid" integer, "rowno" integer, "shorterrormessage" text, "undorepatassetactionimportid" integer);
-CREATE FUNCTION dbo."usp_getundorepatassetaction_invalidimport"("ownerclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getundorepatassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."errormessage",
-           t."ownerclientid",
-           t."rowno",
-           t."shorterrormessage",
-           t."undorepatassetactionimportid"
-    FROM dbo."undorepatassetaction" t
-    WHERE ($1 IS NULL OR t."ownerclientid" = $1)
-    ORDER BY t."undorepatassetactionid"
-$$;
-
--- Silos/UndoRepatAssetAction_ValidImport
-CREATE TYPE dbo."usp_getundorepatassetaction_validimport_row" AS ("assetserialno" text, "assetstatusname" text, "ownerclientid" integer, "repatassetdecisionname" text, "rowno" integer, "undorepatassetactionimportid" integer);
-CREATE FUNCTION dbo."usp_getundorepatassetaction_validimport"("ownerclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getundorepatassetaction_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."assetstatusname",
-           t."ownerclientid",
-           t."repatassetdecisionname",
-           t."rowno",
-           t."undorepatassetactionimportid"
-    FROM dbo."undorepatassetaction" t
-    WHERE ($1 IS NULL OR t."ownerclientid" = $1)
-    ORDER BY t."undorepatassetactionid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- VATRate

@@ -95,27 +95,6 @@ BEGIN
     DELETE FROM dbo.destructionapprovalimport i WHERE i."ConsignmentClientID" = $1;
 END $$;
 
--- The client's import counts and flags, counted from each import's rows.
-CREATE TYPE dbo."usp_getclient_importcount_row" AS ("clientassetimport_torvino_invalidcount" integer, "clientassetimport_torvino_validcount" integer, "clientid" integer, "clientname" text, "clientsimimeiimport_invalidcount" integer, "clientsimimeiimport_validcount" integer, "foreignassetactionimport_invalidcount" integer, "foreignassetactionimport_validcount" integer, "hasclientassetimport_torvino_invalidimport" boolean, "hasclientassetimport_torvino_validimport" boolean, "hasclientsimimeiimport" boolean, "hasclientsimimeiimport_invalidimport" boolean, "hasclientsimimeiimport_validimport" boolean, "hasforeignassetactionimport_invalidimport" boolean, "hasforeignassetactionimport_validimport" boolean, "hasnoclientassetimport_torvino" boolean, "hasnoclientsimimeiimport" boolean, "hasnoforeignassetactionimport" boolean, "hasnoundorepatassetactionimport" boolean, "hasundorepatassetactionimport_invalidimport" boolean, "hasundorepatassetactionimport_validimport" boolean, "undorepatassetactionimport_invalidcount" integer, "undorepatassetactionimport_validcount" integer, "destructionapprovalimport_invalidcount" integer, "destructionapprovalimport_validcount" integer, "hasdestructionapprovalimport_invalidimport" boolean, "hasdestructionapprovalimport_validimport" boolean, "hasnodestructionapprovalimport" boolean, "hasdestructionapprovalimport" boolean);
-CREATE FUNCTION dbo.usp_GetClient_ImportCount(ClientID integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclient_importcount_row" LANGUAGE sql STABLE AS $$
-    SELECT t.clientassetimport_torvino_invalidcount, t.clientassetimport_torvino_validcount, t.clientid, t.clientname,
-           t.clientsimimeiimport_invalidcount, t.clientsimimeiimport_validcount, t.foreignassetactionimport_invalidcount,
-           t.foreignassetactionimport_validcount, t.hasclientassetimport_torvino_invalidimport,
-           t.hasclientassetimport_torvino_validimport, t.hasclientsimimeiimport, t.hasclientsimimeiimport_invalidimport,
-           t.hasclientsimimeiimport_validimport, t.hasforeignassetactionimport_invalidimport,
-           t.hasforeignassetactionimport_validimport, t.hasnoclientassetimport_torvino, t.hasnoclientsimimeiimport,
-           t.hasnoforeignassetactionimport, t.hasnoundorepatassetactionimport, t.hasundorepatassetactionimport_invalidimport,
-           t.hasundorepatassetactionimport_validimport, t.undorepatassetactionimport_invalidcount,
-           t.undorepatassetactionimport_validcount, d.invalid, d.valid, d.invalid > 0, d.valid > 0, d.valid + d.invalid = 0,
-           d.valid + d.invalid > 0
-    FROM dbo.client t
-    CROSS JOIN LATERAL (SELECT count(*) FILTER (WHERE i."IsValid")::int AS valid, count(*) FILTER (WHERE NOT i."IsValid")::int AS invalid
-                        FROM dbo.destructionapprovalimport i WHERE i."ConsignmentClientID" = t.clientid) d
-    WHERE ($1 IS NULL OR t.clientid = $1)
-    ORDER BY t.clientid
-$$;
-
 -- Destruction Approval: the lines in stock not yet approved for destruction or dispatch, by the screen's filters
 -- (DestructionApprovedDate is the date the approval gives, not a filter).
 CREATE TYPE dbo."usp_getsalesorderline_destructionapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "weighbridgeticketname" text, "assetmodelname" text, "manufacturername" text, "manufacturerid" integer, "locationid" integer, "badgeclientname" text, "labelclientname" text, "filterassetmatchtypeid" integer, "assetmatchtypename" text, "isinstorage" boolean, "stockcagestocklocationname" text, "servicecontractfullname" text, "servicecontractid" integer, "checkedindate" date, "destructionapproveddate" date, "handlingunitstocklocationname" text, "originatorclientid" integer, "originatorclientname" text, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "compositeownerclientid" integer, "compositeownerclientname" text);
