@@ -2168,15 +2168,6 @@ END $$;
 -- ClientAssetType
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientAssetType
-CREATE FUNCTION dbo."usp_processclientassettype"("assettypeid" integer DEFAULT NULL, "clientassettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."clientassettype" AS t SET "assettypeid" = coalesce($1, t."assettypeid"), "clientid" = coalesce($3, t."clientid"), "isselected" = coalesce($4, false) WHERE t."clientassettypeid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetType', "usp_processclientassettype"."clientassettypeid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientAssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@ClientID=' || coalesce($3::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($4::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientBadgeLabel
 -- ----------------------------------------------------------------------------------------------------
@@ -3053,29 +3044,6 @@ $$;
 -- ClientInvoiceLineType
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientInvoiceLineType_GridList
-CREATE TYPE dbo."usp_getclientinvoicelinetype_gridlist_row" AS ("clientid" integer, "invoicelinetypeid" integer, "invoicelinetypename" text, "isselected" boolean, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getclientinvoicelinetype_gridlist"("clientid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicelinetype_gridlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."isselected",
-           t."trafficlightid"
-    FROM dbo."clientinvoicelinetype" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-      AND (NOT coalesce($2, false) OR t."isselected")
-    ORDER BY t."clientinvoicelinetypeid"
-$$;
-
--- Silos/ClientInvoiceLineType_IsSelected
-CREATE FUNCTION dbo."usp_processclientinvoicelinetype_isselected"("clientid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLineType_IsSelected', NULL, '@ClientID=' || coalesce($1::text, 'NULL') || ', ' || '@InvoiceLineTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($3::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceNominalBreakdown
 -- ----------------------------------------------------------------------------------------------------
@@ -3591,28 +3559,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ClientTypeItem
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientTypeItem_GridList
-CREATE TYPE dbo."usp_getclienttypeitem_gridlist_row" AS ("clientid" integer, "clienttypeid" integer, "clienttypename" text, "isselected" boolean, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getclienttypeitem_gridlist"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclienttypeitem_gridlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clienttypeid",
-           (SELECT x."clienttypename" FROM dbo."clienttype" x WHERE x."clienttypeid" = t."clienttypeid"),
-           t."isselected",
-           t."trafficlightid"
-    FROM dbo."clienttypeitem" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."clienttypeitemid"
-$$;
-
--- Silos/ClientTypeItem_IsSelected
-CREATE FUNCTION dbo."usp_processclienttypeitem_isselected"("clientid" integer DEFAULT NULL, "clienttypeid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientTypeItem_IsSelected', NULL, '@ClientID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($3::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- Config
@@ -7358,28 +7304,12 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_CalcTotals', "usp_processsalesorder_calctotals"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($2::text, 'NULL') || ', ' || '@PrevStockCageStockLocationID=' || coalesce($3::text, 'NULL') || ', ' || '@SalesOrderLoadID=' || coalesce($4::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($5::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrder_Cancel
-CREATE FUNCTION dbo."usp_processsalesorder_cancel"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Cancel', "usp_processsalesorder_cancel"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrder_CheckIn
 CREATE FUNCTION dbo."usp_processsalesorder_checkin"("salesorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_CheckIn', "usp_processsalesorder_checkin"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrder_Confirm
-CREATE FUNCTION dbo."usp_processsalesorder_confirm"("salesorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Confirm', "usp_processsalesorder_confirm"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrder_ConsignmentRecipientList
@@ -7394,27 +7324,6 @@ RETURNS SETOF dbo."usp_getsalesorder_consignmentrecipientlist_row" LANGUAGE sql 
     WHERE ($1 IS NULL OR t."salesorderid" = $1)
     ORDER BY t."salesorderid"
 $$;
-
--- Silos/SalesOrder_Delivery
-CREATE FUNCTION dbo."usp_processsalesorder_delivery"(INOUT "salesorderid" integer DEFAULT NULL, "unloadedweight" numeric DEFAULT NULL, "weighbridgeticketno" integer DEFAULT NULL, "deliverypalletcount" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."salesorder" AS t ("unloadedweight", "weighbridgeticketno", "deliverypalletcount") VALUES ($2, $3, $4) RETURNING t."salesorderid" INTO "usp_processsalesorder_delivery"."salesorderid";
-    ELSE
-        UPDATE dbo."salesorder" AS t SET "unloadedweight" = coalesce($2, t."unloadedweight"), "weighbridgeticketno" = coalesce($3, t."weighbridgeticketno"), "deliverypalletcount" = coalesce($4, t."deliverypalletcount") WHERE t."salesorderid" = $1;
-    END IF;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Delivery', "usp_processsalesorder_delivery"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@UnloadedWeight=' || coalesce($2::text, 'NULL') || ', ' || '@WeighbridgeTicketNo=' || coalesce($3::text, 'NULL') || ', ' || '@DeliveryPalletCount=' || coalesce($4::text, 'NULL') || ', ' || '@Undo=' || coalesce($5::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrder_DisposalReportSent
-CREATE FUNCTION dbo."usp_processsalesorder_disposalreportsent"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_DisposalReportSent', "usp_processsalesorder_disposalreportsent"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrder_List
 CREATE TYPE dbo."usp_getsalesorder_list_row" AS ("canhavedelivery" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "deliverypalletcount" integer, "expectedpalletcount" integer, "filtersalesorderstatusid" integer, "ischargeable" boolean, "isnonconforming" boolean, "loadno" integer, "locationid" integer, "locationname" text, "orderdate" date, "originatorclientid" integer, "originatorclientname" text, "repatriatedfromclientname" text, "salesorderid" integer, "salesorderlinealloriginalassetcount" integer, "salesorderlinecheckedincount" integer, "salesorderloadid" integer, "salesorderno" integer, "salesorderstatusname" text, "salesordertypeid" integer, "salesordertypename" text, "scheduledcollectiondate" date, "shortordernotes" text, "trafficlightid" integer, "unloadedweight" numeric, "weighbridgeticketname" text);
@@ -7492,14 +7401,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Refresh', NULL, NULL);
-END $$;
-
--- Silos/SalesOrder_RepatriationReportSent
-CREATE FUNCTION dbo."usp_processsalesorder_repatriationreportsent"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_RepatriationReportSent', "usp_processsalesorder_repatriationreportsent"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrder_Report
@@ -7588,14 +7489,6 @@ RETURNS SETOF dbo."usp_getsalesorder_search_row" LANGUAGE sql STABLE AS $$
       AND ($3 IS NULL OR t."salesorderid" = $3)
     ORDER BY t."salesorderid"
 $$;
-
--- Silos/SalesOrder_TriageConsignmentReportSent
-CREATE FUNCTION dbo."usp_processsalesorder_triageconsignmentreportsent"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_TriageConsignmentReportSent', "usp_processsalesorder_triageconsignmentreportsent"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderAssetType
@@ -9067,15 +8960,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_operativesummarytotallist_row" LANGUAGE
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_OriginalServiceContractID
-CREATE FUNCTION dbo."usp_processsalesorderline_originalservicecontractid"("consignmentclientid" integer DEFAULT NULL, "originalassetmodelid" integer DEFAULT NULL, "originalassettypeid" integer DEFAULT NULL, "originalmanufacturerid" integer DEFAULT NULL, "originalmanufactureyear" integer DEFAULT NULL, "originalservicecontractid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "consignmentclientid" = coalesce($1, t."consignmentclientid"), "originalassetmodelid" = coalesce($2, t."originalassetmodelid"), "originalassettypeid" = coalesce($3, t."originalassettypeid"), "originalmanufacturerid" = coalesce($4, t."originalmanufacturerid"), "originalmanufactureyear" = coalesce($5, t."originalmanufactureyear"), "originalservicecontractid" = coalesce($6, t."originalservicecontractid"), "salesorderid" = coalesce($7, t."salesorderid") WHERE t."salesorderlineid" = $8;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_OriginalServiceContractID', "usp_processsalesorderline_originalservicecontractid"."salesorderlineid", '@ConsignmentClientID=' || coalesce($1::text, 'NULL') || ', ' || '@OriginalAssetModelID=' || coalesce($2::text, 'NULL') || ', ' || '@OriginalAssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@OriginalManufacturerID=' || coalesce($4::text, 'NULL') || ', ' || '@OriginalManufactureYear=' || coalesce($5::text, 'NULL') || ', ' || '@OriginalServiceContractID=' || coalesce($6::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($7::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($8::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_OriginalServiceContractList
 CREATE TYPE dbo."usp_getsalesorderline_originalservicecontractlist_row" AS ("assetserialno" text, "consignmentclientid" integer, "isselected" boolean, "originalassetmodelid" integer, "originalassetmodelname" text, "originalassettypeid" integer, "originalassettypename" text, "originalmanufacturerid" integer, "originalmanufacturername" text, "originalmanufactureyear" integer, "originalservicecontractfullname" text, "salesorderid" integer, "salesorderlineid" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_originalservicecontractlist"("consignmentclientid" integer DEFAULT NULL, "originalassetmodelid" integer DEFAULT NULL, "originalassettypeid" integer DEFAULT NULL, "originalmanufacturerid" integer DEFAULT NULL, "originalmanufactureyear" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
@@ -10190,15 +10074,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoRepatAssetDecision', "usp_processsalesorderline_undorepatassetdecision"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
 END $$;
 
--- Silos/SalesOrderLine_UpdateOwnerClient
-CREATE FUNCTION dbo."usp_processsalesorderline_updateownerclient"("newownerclientid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "newownerclientid" = coalesce($1, t."newownerclientid") WHERE t."salesorderlineid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UpdateOwnerClient', "usp_processsalesorderline_updateownerclient"."salesorderlineid", '@NewOwnerClientID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_UpdateServiceContract
 CREATE FUNCTION dbo."usp_processsalesorderline_updateservicecontract"("assettypeid" integer DEFAULT NULL, "newservicecontractid" integer DEFAULT NULL, "newservicecontractisactive" boolean DEFAULT NULL, "newservicecontractname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "iscopyallserviceitem" boolean DEFAULT NULL, "isignorecopyallserviceitemvalidation" boolean DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -10308,14 +10183,6 @@ RETURNS SETOF dbo."usp_getsalesorderload_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
     ORDER BY t."salesorderloadid"
 $$;
-
--- Silos/SalesOrderLoad_Cancel
-CREATE FUNCTION dbo."usp_processsalesorderload_cancel"("salesorderloadid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLoad_Cancel', "usp_processsalesorderload_cancel"."salesorderloadid", '@SalesOrderLoadID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderLoad_List
 CREATE TYPE dbo."usp_getsalesorderload_list_row" AS ("drivername" text, "filtersalesorderid" integer, "haulierbookingref" text, "haulierid" integer, "hauliername" text, "hauliertypeid" integer, "lastupdatedtext" text, "loadno" integer, "loadtypeid" integer, "loadtypename" text, "salesordercount" integer, "salesorderloadid" integer, "vehiclereg" text, "filterconsignmentclientid" integer, "salesorderloadstatusname" text, "trafficlightid" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "hauliertypename" text, "filtersalesorderloadstatusid" integer, "originatorclientnametext" text);
@@ -10701,14 +10568,6 @@ BEGIN
     ELSE
         UPDATE dbo."servicecontract" AS t SET "isassetmodelreq" = coalesce($2, false), "isbadgeclientreq" = coalesce($3, false), "islabelclientreq" = coalesce($4, false), "ismanufacturerserialnoreq" = coalesce($5, false), "ismoduleserialnoreq" = coalesce($6, false), "isautodestructionapprovedoncheckin" = coalesce($7, false), "ischeckinphotoreq" = coalesce($8, false), "ismanufacturerreq" = coalesce($9, false), "ismanufactureyearreq" = coalesce($10, false), "isdestructionapprovalduringprocessing" = coalesce($11, false), "isautodestructionapprovedonrepatallownerexpired" = coalesce($12, false), "iscannibaliseparts" = coalesce($13, false), "isinservicetesting" = coalesce($14, false), "isrhd" = coalesce($15, false), "issimrecoveryatdestruction" = coalesce($16, false), "isusecase4" = coalesce($17, false) WHERE t."servicecontractid" = $1;
     END IF;
-END $$;
-
--- Silos/ServiceContract_Confirm
-CREATE FUNCTION dbo."usp_processservicecontract_confirm"("servicecontractid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContract_Confirm', "usp_processservicecontract_confirm"."servicecontractid", '@ServiceContractID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
 END $$;
 
 -- Silos/ServiceContract_List

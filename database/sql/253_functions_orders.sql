@@ -1,6 +1,7 @@
 -- Orders and dispatch loads: the procedures of these screens whose generated form takes none of the
 -- parameters their Silos send (consignment order lines added by hand, consignment and dispatch loads, dispatch
--- pallets put on a load, the undo-dispatch-approval import, a client's asset types), written by hand.
+-- pallets put on a load, the undo-dispatch-approval import, every asset type ticked where the client has it),
+-- written by hand.
 -- 210_functions_silos.sql leaves these procedures to this file.
 
 ALTER TABLE dbo.undodispatchapprovalimport
@@ -214,9 +215,8 @@ END $$;
 CREATE TYPE dbo."usp_getclientassettype_list_row" AS ("assettypeid" integer, "assettypename" text, "clientassettypeid" integer, "clientid" integer, "lastupdatedtext" text, "isselected" boolean);
 CREATE FUNCTION dbo.usp_GetClientAssetType_List(ClientID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientassettype_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
-           t.clientassettypeid, t.clientid, t.lastupdatedtext, t.isselected
-    FROM dbo.clientassettype t
-    WHERE ($1 IS NULL OR t.clientid = $1)
-    ORDER BY t.clientassettypeid
+    SELECT x.assettypeid, x.assettypename, t.clientassettypeid, $1, t.lastupdatedtext, t.clientassettypeid IS NOT NULL
+    FROM dbo.assettype x
+    LEFT JOIN dbo.clientassettype t ON t.assettypeid = x.assettypeid AND t.clientid = $1
+    ORDER BY x.assettypename
 $$;

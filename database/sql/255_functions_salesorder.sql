@@ -1,0 +1,188 @@
+-- Consignment orders and clients: the actions of SalesOrder.Details, SalesOrder_Delivery.Editor, Consignment
+-- Loads, Service Contracts, Update Service Contracts and the selections on Client.Details, written by hand. An
+-- order goes Open (1) → Confirmed (2) → Delivered (3), or Cancelled (7) while nothing of it is checked in.
+-- 210_functions_silos.sql leaves these procedures to this file.
+
+-- A new order is Open and takes the next order number.
+CREATE SEQUENCE IF NOT EXISTS dbo.salesorderno_seq;
+ALTER TABLE dbo.salesorder ALTER COLUMN salesorderstatusid SET DEFAULT 1,
+    ALTER COLUMN salesorderno SET DEFAULT nextval('dbo.salesorderno_seq');
+
+CREATE FUNCTION dbo.SalesOrder_SetStatus(SalesOrderID integer, SalesOrderStatusID integer)
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.salesorder o SET salesorderstatusid = $2,
+        trafficlightid = CASE WHEN $2 IN (4, 6, 9, 10, 12) THEN 1 WHEN $2 = 7 THEN 3 ELSE 2 END,
+        isconfirmed = $2 NOT IN (1, 7), isnotconfirmed = $2 IN (1, 7)
+    WHERE o.salesorderid = $1;
+$$;
+
+CREATE FUNCTION dbo.usp_ProcessSalesOrder_Confirm(SalesOrderID integer DEFAULT NULL, Undo boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE
+    v_status integer;
+BEGIN
+    SELECT o.salesorderstatusid INTO v_status FROM dbo.salesorder o WHERE o.salesorderid = $1;
+    IF coalesce($2, false) THEN
+        IF coalesce(v_status, 1) <> 2 THEN
+            RAISE EXCEPTION '*Only a confirmed consignment order can be set back to open';
+        END IF;
+        PERFORM dbo.SalesOrder_SetStatus($1, 1);
+        UPDATE dbo.salesorder o SET confirmedtext = NULL WHERE o.salesorderid = $1;
+    ELSE
+        IF coalesce(v_status, 1) NOT IN (1, 11) THEN
+            RAISE EXCEPTION '*Only an open consignment order can be confirmed';
+        END IF;
+        PERFORM dbo.SalesOrder_SetStatus($1, 2);
+        UPDATE dbo.salesorder o SET confirmedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') WHERE o.salesorderid = $1;
+    END IF;
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessSalesOrder_Cancel(SalesOrderID integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    IF EXISTS (SELECT 1 FROM dbo.salesorderline l WHERE l.salesorderid = $1 AND l.checkedindate IS NOT NULL) THEN
+        RAISE EXCEPTION '*The consignment order has checked-in assets and cannot be cancelled';
+    END IF;
+    PERFORM dbo.SalesOrder_SetStatus($1, 7);
+    UPDATE dbo.salesorder o SET cancelledtext = true WHERE o.salesorderid = $1;
+END $$;
+
+-- Delivery: the weighbridge ticket, unloaded weight and delivery pallet count, and the status Delivered; undo
+-- while nothing is checked in.
+CREATE FUNCTION dbo.usp_ProcessSalesOrder_Delivery(INOUT SalesOrderID integer DEFAULT NULL, UnloadedWeight numeric DEFAULT NULL,
+        WeighbridgeTicketNo integer DEFAULT NULL, DeliveryPalletCount integer DEFAULT NULL, Undo boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF coalesce($5, false) THEN
+        IF EXISTS (SELECT 1 FROM dbo.salesorderline l WHERE l.salesorderid = $1 AND l.checkedindate IS NOT NULL) THEN
+            RAISE EXCEPTION '*The consignment order has checked-in assets: its delivery cannot be undone';
+        END IF;
+        UPDATE dbo.salesorder o SET actualdeliverydatetime = NULL, actualdeliverytext = NULL, unloadedweight = NULL,
+            weighbridgeticketno = NULL, weighbridgeticketname = NULL
+        WHERE o.salesorderid = $1;
+        PERFORM dbo.SalesOrder_SetStatus($1, 2);
+        RETURN;
+    END IF;
+    IF EXISTS (SELECT 1 FROM dbo.salesorder o WHERE o.salesorderid = $1 AND o.salesorderstatusid = 7) THEN
+        RAISE EXCEPTION '*The consignment order is cancelled';
+    END IF;
+    UPDATE dbo.salesorder o SET actualdeliverydatetime = localtimestamp, actualdeliverytext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
+        unloadedweight = $2, weighbridgeticketno = $3, weighbridgeticketname = 'WB' || $3,
+        deliverypalletcount = coalesce($4, o.deliverypalletcount)
+    WHERE o.salesorderid = $1;
+    PERFORM dbo.SalesOrder_SetStatus($1, 3);
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessSalesOrder_DisposalReportSent(SalesOrderID integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.salesorder o SET disposalreportsenttext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') WHERE o.salesorderid = $1;
+$$;
+
+CREATE FUNCTION dbo.usp_ProcessSalesOrder_RepatriationReportSent(SalesOrderID integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.salesorder o SET repatriationreportsenttext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') WHERE o.salesorderid = $1;
+$$;
+
+CREATE FUNCTION dbo.usp_ProcessSalesOrder_TriageConsignmentReportSent(SalesOrderID integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.salesorder o SET triageconsignmentreportsenttext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') WHERE o.salesorderid = $1;
+$$;
+
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLoad_Cancel(SalesOrderLoadID integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    IF EXISTS (SELECT 1 FROM dbo.salesorder o WHERE o.salesorderloadid = $1 AND o.salesorderstatusid NOT IN (1, 2, 7, 11)) THEN
+        RAISE EXCEPTION '*The consignment load has delivered orders and cannot be cancelled';
+    END IF;
+    UPDATE dbo.salesorderload l SET iscancelled = true, cancelledtext = true, trafficlightid = 3, salesorderloadstatusname = 'Cancelled'
+    WHERE l.salesorderloadid = $1;
+    UPDATE dbo.salesorder o SET salesorderloadid = NULL WHERE o.salesorderloadid = $1;
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessServiceContract_Confirm(ServiceContractID integer DEFAULT NULL, Undo boolean DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.servicecontract s SET isconfirmed = NOT coalesce($2, false), ispending = coalesce($2, false),
+        confirmedtext = CASE WHEN coalesce($2, false) THEN NULL ELSE to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') END,
+        servicecontractstatusname = CASE WHEN coalesce($2, false) THEN 'Pending' ELSE 'Confirmed' END,
+        trafficlightid = CASE WHEN coalesce($2, false) THEN 2 ELSE 1 END
+    WHERE s.servicecontractid = $1;
+$$;
+
+-- Update Service Contracts / owner: a line's original details and service contract, or its owner.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_OriginalServiceContractID(ConsignmentClientID integer DEFAULT NULL,
+        OriginalAssetModelID integer DEFAULT NULL, OriginalAssetTypeID integer DEFAULT NULL, OriginalManufacturerID integer DEFAULT NULL,
+        OriginalManufactureYear integer DEFAULT NULL, OriginalServiceContractID integer DEFAULT NULL, SalesOrderID integer DEFAULT NULL,
+        SalesOrderLineID integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    UPDATE dbo.salesorderline l SET originalservicecontractid = $6, servicecontractid = coalesce($6, l.servicecontractid),
+        originalassetmodelid = coalesce($2, l.originalassetmodelid), originalassettypeid = coalesce($3, l.originalassettypeid),
+        originalmanufacturerid = coalesce($4, l.originalmanufacturerid), originalmanufactureyear = coalesce($5, l.originalmanufactureyear),
+        servicecontractfullname = (SELECT s.servicecontractname FROM dbo.servicecontract s WHERE s.servicecontractid = $6)
+    WHERE ($8 IS NOT NULL AND l.salesorderlineid = $8)
+       OR ($8 IS NULL AND l.salesorderid = $7 AND ($1 IS NULL OR l.consignmentclientid = $1) AND l.originalservicecontractid IS NULL
+           AND ($3 IS NULL OR l.assettypeid = $3) AND ($2 IS NULL OR l.assetmodelid = $2));
+    IF NOT FOUND THEN
+        RAISE EXCEPTION '*There are no consignment order lines to update';
+    END IF;
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_UpdateOwnerClient(NewOwnerClientID integer DEFAULT NULL, SalesOrderLineID integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    UPDATE dbo.salesorderline l SET ownerclientid = $1, compositeownerclientid = $1 WHERE l.salesorderlineid = $2;
+    UPDATE dbo.asset a SET ownerclientid = $1, compositeownerclientid = $1
+    WHERE a.assetid = (SELECT l.assetid FROM dbo.salesorderline l WHERE l.salesorderlineid = $2);
+END $$;
+
+-- Client.Details: the client's asset types, invoice line types and client types, each ticked or not.
+CREATE FUNCTION dbo.usp_ProcessClientAssetType(AssetTypeID integer DEFAULT NULL, ClientAssetTypeID integer DEFAULT NULL,
+        ClientID integer DEFAULT NULL, IsSelected boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    DELETE FROM dbo.clientassettype t WHERE t.clientid = $3 AND t.assettypeid = $1;
+    IF coalesce($4, false) THEN
+        INSERT INTO dbo.clientassettype (clientid, assettypeid, isselected, lastupdatedtext)
+        VALUES ($3, $1, true, to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'));
+    END IF;
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessClientInvoiceLineType_IsSelected(ClientID integer DEFAULT NULL, InvoiceLineTypeID integer DEFAULT NULL,
+        IsSelected boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    DELETE FROM dbo.clientinvoicelinetype t WHERE t.clientid = $1 AND t.invoicelinetypeid = $2;
+    IF coalesce($3, false) THEN
+        INSERT INTO dbo.clientinvoicelinetype (clientid, invoicelinetypeid, isselected, trafficlightid) VALUES ($1, $2, true, 1);
+    END IF;
+END $$;
+
+CREATE FUNCTION dbo.usp_ProcessClientTypeItem_IsSelected(ClientID integer DEFAULT NULL, ClientTypeID integer DEFAULT NULL,
+        IsSelected boolean DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    DELETE FROM dbo.clienttypeitem t WHERE t.clientid = $1 AND t.clienttypeid = $2;
+    IF coalesce($3, false) THEN
+        INSERT INTO dbo.clienttypeitem (clientid, clienttypeid, isselected, trafficlightid) VALUES ($1, $2, true, 1);
+    END IF;
+END $$;
+
+-- Every type, ticked where the client has it.
+CREATE TYPE dbo."usp_getclientinvoicelinetype_gridlist_row" AS ("clientid" integer, "invoicelinetypeid" integer, "invoicelinetypename" text, "isselected" boolean, "trafficlightid" integer);
+CREATE FUNCTION dbo.usp_GetClientInvoiceLineType_GridList(ClientID integer DEFAULT NULL, IsSelected boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicelinetype_gridlist_row" LANGUAGE sql STABLE AS $$
+    SELECT $1, x.invoicelinetypeid, x.invoicelinetypename, t.clientid IS NOT NULL, CASE WHEN t.clientid IS NULL THEN 2 ELSE 1 END
+    FROM dbo.invoicelinetype x
+    LEFT JOIN dbo.clientinvoicelinetype t ON t.invoicelinetypeid = x.invoicelinetypeid AND t.clientid = $1 AND t.isselected
+    WHERE NOT coalesce($2, false) OR t.clientid IS NOT NULL
+    ORDER BY x.invoicelinetypename
+$$;
+
+CREATE TYPE dbo."usp_getclienttypeitem_gridlist_row" AS ("clientid" integer, "clienttypeid" integer, "clienttypename" text, "isselected" boolean, "trafficlightid" integer);
+CREATE FUNCTION dbo.usp_GetClientTypeItem_GridList(ClientID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclienttypeitem_gridlist_row" LANGUAGE sql STABLE AS $$
+    SELECT $1, x.clienttypeid, x.clienttypename, t.clientid IS NOT NULL, CASE WHEN t.clientid IS NULL THEN 2 ELSE 1 END
+    FROM dbo.clienttype x
+    LEFT JOIN dbo.clienttypeitem t ON t.clienttypeid = x.clienttypeid AND t.clientid = $1 AND t.isselected
+    ORDER BY x.clienttypename
+$$;
