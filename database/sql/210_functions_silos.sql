@@ -6816,43 +6816,6 @@ BEGIN
     DELETE FROM dbo."repatassetaction" t WHERE t."repatassetactionid" = $1;
 END $$;
 
--- Silos/RepatAssetAction_Commit
-CREATE FUNCTION dbo."usp_processrepatassetaction_commit"("repatassetactionid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetAction_Commit', "usp_processrepatassetaction_commit"."repatassetactionid", '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/RepatAssetAction_InvalidImport
-CREATE TYPE dbo."usp_getrepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "rowno" integer, "shorterrormessage" text, "repatassetactionid" integer, "repatassetactionimportid" integer);
-CREATE FUNCTION dbo."usp_getrepatassetaction_invalidimport"()
-RETURNS SETOF dbo."usp_getrepatassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage",
-           t."repatassetactionid",
-           t."repatassetactionimportid"
-    FROM dbo."repatassetaction" t
-    ORDER BY t."repatassetactionid"
-$$;
-
--- Silos/RepatAssetAction_ValidImport
-CREATE TYPE dbo."usp_getrepatassetaction_validimport_row" AS ("assetserialno" text, "rowno" integer, "repatassetactionid" integer, "repatassetactionimportid" integer, "suggestedownerclientid" integer, "suggestedownerclientname" text);
-CREATE FUNCTION dbo."usp_getrepatassetaction_validimport"("repatassetactionid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatassetaction_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."rowno",
-           t."repatassetactionid",
-           t."repatassetactionimportid",
-           t."suggestedownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
-    FROM dbo."repatassetaction" t
-    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
-    ORDER BY t."repatassetactionid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAssetActionFile
 -- ----------------------------------------------------------------------------------------------------
@@ -6895,32 +6858,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAssetActionImport
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/RepatAssetActionImport_Delete
-CREATE FUNCTION dbo."usp_processrepatassetactionimport_delete"("repatassetactionid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."repatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."repatassetactionid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetActionImport_Delete', NULL, '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/RepatAssetActionImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processrepatassetactionimport_deleteinvalid"("repatassetactionid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."repatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."repatassetactionid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetActionImport_DeleteInvalid', NULL, '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/RepatAssetActionImport_Validate
-CREATE FUNCTION dbo."usp_processrepatassetactionimport_validate"("repatassetactionid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetActionImport_Validate', NULL, '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAssetAllOwner
@@ -7618,14 +7555,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_additionalasset_reportlist_row" LANGUAG
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_ApproveAllForDispatch
-CREATE FUNCTION dbo."usp_processsalesorderline_approveallfordispatch"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveAllForDispatch', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@FailureCategoryID=' || coalesce($6::text, 'NULL') || ', ' || '@FilterAssetMatchTypeID=' || coalesce($7::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($8::text, 'NULL') || ', ' || '@IsInStorage=' || coalesce($9::text, 'NULL') || ', ' || '@IsNotInStorage=' || coalesce($10::text, 'NULL') || ', ' || '@LocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($12::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($13::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($14::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($15::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($16::text, 'NULL') || ', ' || '@IsRepatriation=' || coalesce($17::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($18::text, 'NULL') || ', ' || '@ReturnReasonID=' || coalesce($19::text, 'NULL') || ', ' || '@ModelGroupID=' || coalesce($20::text, 'NULL') || ', ' || '@WorkflowTypeID=' || coalesce($21::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($22::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_AssetMatchTypeID
 CREATE TYPE dbo."usp_getsalesorderline_assetmatchtypeid_row" AS ("assetid" integer, "assetid_manufacturerserialno" text, "assetid_moduleserialno" text, "assetmatchtypeid" integer, "assetmatchtypename" text, "assetserialno" text, "assettypeid" integer, "badgeclientid" integer, "compositeassetmodelid" integer, "compositeassettypeid" integer, "compositemanufacturerid" integer, "compositemanufactureyear" integer, "labelclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "compositeconsignmentclientid" integer, "compositesalesorderid" integer, "suggestedownerclientid" integer, "duplicatetext" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_assetmatchtypeid"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "duplicatetext" text DEFAULT NULL)
@@ -8212,23 +8141,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_dispatchapproved_reportlist_row" LANGUA
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_DispatchLayerStockLocationID
-CREATE FUNCTION dbo."usp_processsalesorderline_dispatchlayerstocklocationid"("dispatchlayerstocklocationname" text DEFAULT NULL, "dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, INOUT "stocklocationstatusid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL, "screenconveyormodeid" integer DEFAULT NULL, "screenstockcagestocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "dispatchlayerstocklocationname" = coalesce($1, t."dispatchlayerstocklocationname"), "dispatchpalletstocklocationname" = coalesce($2, t."dispatchpalletstocklocationname"), "locationid" = coalesce($3, t."locationid"), "dispatchorderid" = coalesce($5, t."dispatchorderid"), "stocklocationstatusid" = coalesce($6, t."stocklocationstatusid"), "webuid" = coalesce($7, t."webuid"), "screenconveyormodeid" = coalesce($8, t."screenconveyormodeid"), "screenstockcagestocklocationid" = coalesce($9, t."screenstockcagestocklocationid") WHERE t."salesorderlineid" = $4;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DispatchLayerStockLocationID', "usp_processsalesorderline_dispatchlayerstocklocationid"."salesorderlineid", '@DispatchLayerStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@StockLocationStatusID=' || coalesce($6::text, 'NULL') || ', ' || '@WebUID=' || coalesce($7::text, 'NULL') || ', ' || '@ScreenConveyorModeID=' || coalesce($8::text, 'NULL') || ', ' || '@ScreenStockCageStockLocationID=' || coalesce($9::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_DispatchPalletStockLocationID
-CREATE FUNCTION dbo."usp_processsalesorderline_dispatchpalletstocklocationid"("dispatchorderid" integer DEFAULT NULL, "dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DispatchPalletStockLocationID', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@StockCageStockLocationID=' || coalesce($4::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_Dispatched_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_dispatched_reportlist_row" AS ("salesorderid" integer, "assettypename" text, "totalassetcount" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_dispatched_reportlist"("salesorderid" integer DEFAULT NULL)
@@ -8384,15 +8296,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetConsignmentClientEmailSent', "usp_processsalesorderline_foreignassetconsignmentclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_ForeignAssetDecision
-CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetdecision"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "foreignassetactiontextid" integer DEFAULT NULL, "foreignassetdecisionid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "suggestedownerclientid" integer DEFAULT NULL, "compositebadgelabelclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "assetmodelid" = coalesce($1, t."assetmodelid"), "assettypeid" = coalesce($2, t."assettypeid"), "consignmentclientid" = coalesce($3, t."consignmentclientid"), "foreignassetactiontextid" = coalesce($4, t."foreignassetactiontextid"), "foreignassetdecisionid" = coalesce($5, t."foreignassetdecisionid"), "servicecontractid" = coalesce($7, t."servicecontractid"), "suggestedownerclientid" = coalesce($8, t."suggestedownerclientid"), "compositebadgelabelclientid" = coalesce($9, t."compositebadgelabelclientid") WHERE t."salesorderlineid" = $6;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetDecision', "usp_processsalesorderline_foreignassetdecision"."salesorderlineid", '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($3::text, 'NULL') || ', ' || '@ForeignAssetActionTextID=' || coalesce($4::text, 'NULL') || ', ' || '@ForeignAssetDecisionID=' || coalesce($5::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($6::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($7::text, 'NULL') || ', ' || '@SuggestedOwnerClientID=' || coalesce($8::text, 'NULL') || ', ' || '@CompositeBadgeLabelClientID=' || coalesce($9::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrderLine_ForeignAssetDecisionInProgressList
@@ -9370,15 +9273,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatassetactiontext_row" LANGUAGE sql 
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_RepatAssetDecision
-CREATE FUNCTION dbo."usp_processsalesorderline_repatassetdecision"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "repatassetactiontextid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "assetmodelid" = coalesce($1, t."assetmodelid"), "assettypeid" = coalesce($2, t."assettypeid"), "ownerclientid" = coalesce($3, t."ownerclientid"), "repatassetactiontextid" = coalesce($4, t."repatassetactiontextid"), "repatassetdecisionid" = coalesce($5, t."repatassetdecisionid"), "servicecontractid" = coalesce($7, t."servicecontractid"), "clientinvoicegroupid" = coalesce($8, t."clientinvoicegroupid"), "clientinvoicegrouptypeid" = coalesce($9, t."clientinvoicegrouptypeid"), "consignmentclientid" = coalesce($10, t."consignmentclientid") WHERE t."salesorderlineid" = $6;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_RepatAssetDecision', "usp_processsalesorderline_repatassetdecision"."salesorderlineid", '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($3::text, 'NULL') || ', ' || '@RepatAssetActionTextID=' || coalesce($4::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($5::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($6::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($7::text, 'NULL') || ', ' || '@ClientInvoiceGroupID=' || coalesce($8::text, 'NULL') || ', ' || '@ClientInvoiceGroupTypeID=' || coalesce($9::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($10::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_RepatAssetDecisionInProgressList
 CREATE TYPE dbo."usp_getsalesorderline_repatassetdecisioninprogresslist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "labelclientname" text, "manufacturername" text, "ownerclientid" integer, "repatassetactiontext" text, "repatassetactiontextid" integer, "salesorderlineid" integer, "servicecontractid" integer, "servicecontractname" text, "shortrepatassetactiontext" text, "suggestedservicecontractid" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_repatassetdecisioninprogresslist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "repatassetactiontextid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
@@ -9986,14 +9880,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_triageasset_reportlist_row" LANGUAGE sq
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_UndoApproveAllForDispatch
-CREATE FUNCTION dbo."usp_processsalesorderline_undoapproveallfordispatch"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchapproveddate" date DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoApproveAllForDispatch', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@DispatchApprovedDate=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@IsInStorage=' || coalesce($6::text, 'NULL') || ', ' || '@IsNotInStorage=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($11::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($12::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($13::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($14::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($15::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_UndoDispatchApprovalList
 CREATE TYPE dbo."usp_getsalesorderline_undodispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "dispatchapproveddate" date, "isinstorage" boolean, "isnotinstorage" boolean, "isselected" boolean, "locationid" integer, "locationname" text, "manufacturerid" integer, "manufacturername" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "dispatchorderid" integer, "dispatchapprovedbyuid" integer, "dispatchapproveddatetime" timestamp, "dispatchapproveduserinitials" text, "undo" boolean, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "salesorderno" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "consignmentclientid" integer, "consignmentclientname" text, "dispatchapprovedstatusname" text, "stocklocationfullname" text, "stocklocationname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_undodispatchapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchapproveddate" date DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "dispatchapprovedbyuid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
@@ -10307,42 +10193,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     DELETE FROM dbo."salesordertransferline" t WHERE t."salesordertransferlineid" = $1;
-END $$;
-
--- Silos/SalesOrderTransferLine_Add
-CREATE FUNCTION dbo."usp_processsalesordertransferline_add"("salesorderid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."salesordertransferline" AS t ("salesorderid", "salesorderlineid") VALUES ($1, $2);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_Add', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLine_Add
-CREATE FUNCTION dbo."usp_processsalesordertransferline_delete"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesordertransferline" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_Delete', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLine_AddAllRepatriation
-CREATE FUNCTION dbo."usp_processsalesordertransferline_addallrepatriation"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."salesordertransferline" AS t ("assetmodelid", "assetserialno", "assettypeid", "currentsalesorderid", "currentservicecontractid", "filterassetstatusid", "locationid", "manufacturerid", "salesorderid", "ownerclientid", "consignmentclientid", "criticalfailurecategoryid") VALUES ($1, $2, $3, $4, $5, $6, $7, $8, $9, $11, $12, $13);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_AddAllRepatriation', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@CurrentSalesOrderID=' || coalesce($4::text, 'NULL') || ', ' || '@CurrentServiceContractID=' || coalesce($5::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($6::text, 'NULL') || ', ' || '@LocationID=' || coalesce($7::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($8::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($9::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($10::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($11::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($12::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($13::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLine_AddAllServiceContract
-CREATE FUNCTION dbo."usp_processsalesordertransferline_addallservicecontract"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."salesordertransferline" AS t ("assetmodelid", "assetserialno", "assettypeid", "consignmentclientid", "currentsalesorderid", "currentservicecontractid", "filterassetstatusid", "locationid", "manufacturerid", "salesorderid", "criticalfailurecategoryid") VALUES ($1, $2, $3, $4, $5, $6, $7, $8, $9, $10, $12);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_AddAllServiceContract', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($4::text, 'NULL') || ', ' || '@CurrentSalesOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@CurrentServiceContractID=' || coalesce($6::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($11::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($12::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrderTransferLine_List
@@ -11035,15 +10885,6 @@ BEGIN
     DELETE FROM dbo."stocklocation" t WHERE t."stocklocationid" = $1;
 END $$;
 
--- Silos/StockLocation_AddDispatchPallet
-CREATE FUNCTION dbo."usp_processstocklocation_adddispatchpallet"("dispatchorderid" integer DEFAULT NULL, "layercount" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationname" text DEFAULT NULL, INOUT "stocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."stocklocation" AS t ("dispatchorderid", "layercount", "locationid", "parentstocklocationname") VALUES ($1, $2, $3, $4) RETURNING t."stocklocationid" INTO "usp_processstocklocation_adddispatchpallet"."stocklocationid";
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AddDispatchPallet', "usp_processstocklocation_adddispatchpallet"."stocklocationid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($4::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($5::text, 'NULL'));
-END $$;
-
 -- Silos/StockLocation_AddStockCage
 CREATE FUNCTION dbo."usp_processstocklocation_addstockcage"("consignmentclientid" integer DEFAULT NULL, "layercount" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, INOUT "stockcagestocklocationid" integer DEFAULT NULL, "parentstocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -11073,36 +10914,12 @@ RETURNS SETOF dbo."usp_getstocklocation_checkinarea_row" LANGUAGE sql STABLE AS 
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_CloseDispatchPallet
-CREATE FUNCTION dbo."usp_processstocklocation_closedispatchpallet"("undo" boolean DEFAULT NULL, "dispatchpalletstocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CloseDispatchPallet', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/StockLocation_CloseStockCage
 CREATE FUNCTION dbo."usp_processstocklocation_closestockcage"("locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "undo" boolean DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CloseStockCage', NULL, '@LocationID=' || coalesce($1::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@Undo=' || coalesce($3::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_CompleteDispatchLayer
-CREATE FUNCTION dbo."usp_processstocklocation_completedispatchlayer"("undo" boolean DEFAULT NULL, "dispatchlayerstocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteDispatchLayer', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchLayerStockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_CompleteDispatchPallet
-CREATE FUNCTION dbo."usp_processstocklocation_completedispatchpallet"("dispatchpalletstocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteDispatchPallet', NULL, '@DispatchPalletStockLocationID=' || coalesce($1::text, 'NULL'));
 END $$;
 
 -- Silos/StockLocation_CompleteStockCage
