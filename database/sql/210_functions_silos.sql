@@ -6816,6 +6816,20 @@ BEGIN
     DELETE FROM dbo."repatassetaction" t WHERE t."repatassetactionid" = $1;
 END $$;
 
+-- Silos/RepatAssetAction_InvalidImport
+CREATE TYPE dbo."usp_getrepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "rowno" integer, "shorterrormessage" text, "repatassetactionid" integer, "repatassetactionimportid" integer);
+CREATE FUNCTION dbo."usp_getrepatassetaction_invalidimport"()
+RETURNS SETOF dbo."usp_getrepatassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."errormessage",
+           t."rowno",
+           t."shorterrormessage",
+           t."repatassetactionid",
+           t."repatassetactionimportid"
+    FROM dbo."repatassetaction" t
+    ORDER BY t."repatassetactionid"
+$$;
+
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAssetActionFile
 -- ----------------------------------------------------------------------------------------------------

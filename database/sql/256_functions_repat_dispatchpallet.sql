@@ -83,13 +83,6 @@ BEGIN
     PERFORM dbo.RepatAssetAction_SetCounts($1);
 END $$;
 
-CREATE TYPE dbo."usp_getrepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "rowno" integer, "shorterrormessage" text, "repatassetactionid" integer, "repatassetactionimportid" integer);
-CREATE FUNCTION dbo.usp_GetRepatAssetAction_InvalidImport(RepatAssetActionID integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT i."AssetSerialNo", i."ErrorMessage", i."RowNo", i."ErrorMessage", i."RepatAssetActionID", i.repatassetactionimportid
-    FROM dbo.repatassetactionimport i WHERE i."RepatAssetActionID" = $1 AND NOT i."IsValid" ORDER BY i."RowNo"
-$$;
-
 CREATE TYPE dbo."usp_getrepatassetaction_validimport_row" AS ("assetserialno" text, "rowno" integer, "repatassetactionid" integer, "repatassetactionimportid" integer, "suggestedownerclientid" integer, "suggestedownerclientname" text);
 CREATE FUNCTION dbo.usp_GetRepatAssetAction_ValidImport(RepatAssetActionID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getrepatassetaction_validimport_row" LANGUAGE sql STABLE AS $$
