@@ -1763,67 +1763,6 @@ $$;
 -- ClientAssetImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientAssetImport_TorviNo_Commit
-CREATE FUNCTION dbo."usp_processclientassetimport_torvino_commit"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_Commit', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_TorviNo_Delete
-CREATE FUNCTION dbo."usp_processclientassetimport_torvino_delete"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_Delete', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_TorviNo_DeleteInvalid
-CREATE FUNCTION dbo."usp_processclientassetimport_torvino_deleteinvalid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_DeleteInvalid', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_TorviNo_InvalidImport
-CREATE TYPE dbo."usp_getclientassetimport_torvino_invalidimport_row" AS ("assettype" text, "errormessage" text, "importid" integer, "rowno" integer, "serialnumber" text, "shorterrormessage" text);
-CREATE FUNCTION dbo."usp_getclientassetimport_torvino_invalidimport"()
-RETURNS SETOF dbo."usp_getclientassetimport_torvino_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettype",
-           t."errormessage",
-           t."importid",
-           t."rowno",
-           t."serialnumber",
-           t."shorterrormessage"
-    FROM dbo."clientassetimport" t
-    ORDER BY t."clientassetimportid"
-$$;
-
--- Silos/ClientAssetImport_TorviNo_ValidImport
-CREATE TYPE dbo."usp_getclientassetimport_torvino_validimport_row" AS ("assettype" text, "importid" integer, "rowno" integer, "serialnumber" text, "isadd" boolean, "isupdate" boolean, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getclientassetimport_torvino_validimport"()
-RETURNS SETOF dbo."usp_getclientassetimport_torvino_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettype",
-           t."importid",
-           t."rowno",
-           t."serialnumber",
-           t."isadd",
-           t."isupdate",
-           t."trafficlightid"
-    FROM dbo."clientassetimport" t
-    ORDER BY t."clientassetimportid"
-$$;
-
--- Silos/ClientAssetImport_TorviNo_Validate
-CREATE FUNCTION dbo."usp_processclientassetimport_torvino_validate"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_Validate', NULL, NULL);
-END $$;
-
 -- Silos/ClientAssetImport_ValbeTro_Commit
 CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_commit"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -1890,29 +1829,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ClientAssetType
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientAssetType
-CREATE FUNCTION dbo."usp_processclientassettype"("assettypeid" integer DEFAULT NULL, "clientassettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."clientassettype" AS t SET "assettypeid" = coalesce($1, t."assettypeid"), "clientid" = coalesce($3, t."clientid"), "isselected" = coalesce($4, false) WHERE t."clientassettypeid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetType', "usp_processclientassettype"."clientassettypeid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientAssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@ClientID=' || coalesce($3::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($4::text, 'NULL'));
-END $$;
-
--- Silos/ClientAssetType_List
-CREATE TYPE dbo."usp_getclientassettype_list_row" AS ("assettypeid" integer, "assettypename" text, "clientassettypeid" integer, "clientid" integer, "lastupdatedtext" text, "isselected" boolean);
-CREATE FUNCTION dbo."usp_getclientassettype_list"()
-RETURNS SETOF dbo."usp_getclientassettype_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientassettypeid",
-           t."clientid",
-           t."lastupdatedtext",
-           t."isselected"
-    FROM dbo."clientassettype" t
-    ORDER BY t."clientassettypeid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientBadgeLabel
@@ -2790,29 +2706,6 @@ $$;
 -- ClientInvoiceLineType
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientInvoiceLineType_GridList
-CREATE TYPE dbo."usp_getclientinvoicelinetype_gridlist_row" AS ("clientid" integer, "invoicelinetypeid" integer, "invoicelinetypename" text, "isselected" boolean, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getclientinvoicelinetype_gridlist"("clientid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicelinetype_gridlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."isselected",
-           t."trafficlightid"
-    FROM dbo."clientinvoicelinetype" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-      AND (NOT coalesce($2, false) OR t."isselected")
-    ORDER BY t."clientinvoicelinetypeid"
-$$;
-
--- Silos/ClientInvoiceLineType_IsSelected
-CREATE FUNCTION dbo."usp_processclientinvoicelinetype_isselected"("clientid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLineType_IsSelected', NULL, '@ClientID=' || coalesce($1::text, 'NULL') || ', ' || '@InvoiceLineTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($3::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceNominalBreakdown
 -- ----------------------------------------------------------------------------------------------------
@@ -3307,71 +3200,9 @@ BEGIN
     DELETE FROM dbo."clientsimimei" t WHERE t."clientsimimeiid" = $1;
 END $$;
 
--- Silos/ClientSIMIMEI_Commit
-CREATE FUNCTION dbo."usp_processclientsimimei_commit"("clientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEI_Commit', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ClientSIMIMEI_InvalidImport
-CREATE TYPE dbo."usp_getclientsimimei_invalidimport_row" AS ("clientid" integer, "clientsimimeiimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text, "simimeino" text);
-CREATE FUNCTION dbo."usp_getclientsimimei_invalidimport"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientsimimei_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientsimimeiimportid",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage",
-           t."simimeino"
-    FROM dbo."clientsimimei" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."clientsimimeiid"
-$$;
-
--- Silos/ClientSIMIMEI_ValidImport
-CREATE TYPE dbo."usp_getclientsimimei_validimport_row" AS ("clientid" integer, "clientsimimeiimportid" integer, "rowno" integer, "simimeino" text);
-CREATE FUNCTION dbo."usp_getclientsimimei_validimport"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientsimimei_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientsimimeiimportid",
-           t."rowno",
-           t."simimeino"
-    FROM dbo."clientsimimei" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."clientsimimeiid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientSIMIMEIImport
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientSIMIMEIImport_Delete
-CREATE FUNCTION dbo."usp_processclientsimimeiimport_delete"("clientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."clientsimimeiimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."clientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEIImport_Delete', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ClientSIMIMEIImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processclientsimimeiimport_deleteinvalid"("clientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."clientsimimeiimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."clientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEIImport_DeleteInvalid', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ClientSIMIMEIImport_Validate
-CREATE FUNCTION dbo."usp_processclientsimimeiimport_validate"("clientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientSIMIMEIImport_Validate', NULL, '@ClientID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientType
@@ -3390,28 +3221,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ClientTypeItem
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientTypeItem_GridList
-CREATE TYPE dbo."usp_getclienttypeitem_gridlist_row" AS ("clientid" integer, "clienttypeid" integer, "clienttypename" text, "isselected" boolean, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getclienttypeitem_gridlist"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclienttypeitem_gridlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clienttypeid",
-           (SELECT x."clienttypename" FROM dbo."clienttype" x WHERE x."clienttypeid" = t."clienttypeid"),
-           t."isselected",
-           t."trafficlightid"
-    FROM dbo."clienttypeitem" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."clienttypeitemid"
-$$;
-
--- Silos/ClientTypeItem_IsSelected
-CREATE FUNCTION dbo."usp_processclienttypeitem_isselected"("clientid" integer DEFAULT NULL, "clienttypeid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientTypeItem_IsSelected', NULL, '@ClientID=' || coalesce($1::text, 'NULL') || ', ' || '@ClientTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($3::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- Config
@@ -4397,14 +4206,6 @@ RETURNS SETOF dbo."usp_getdispatchload_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."dispatchloadid" = $1)
     ORDER BY t."dispatchloadid"
 $$;
-
--- Silos/DispatchLoad
-CREATE FUNCTION dbo."usp_savedispatchload"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."dispatchload" DEFAULT VALUES;
-END $$;
 
 -- Silos/DispatchLoad_SimpleList
 CREATE TYPE dbo."usp_getdispatchload_simplelist_row" AS ("dispatchloadid" integer, "dispatchloadnotext" text, "isallopen" boolean);
@@ -6190,14 +5991,6 @@ BEGIN
     DELETE FROM dbo."repatassetaction" t WHERE t."repatassetactionid" = $1;
 END $$;
 
--- Silos/RepatAssetAction_Commit
-CREATE FUNCTION dbo."usp_processrepatassetaction_commit"("repatassetactionid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetAction_Commit', "usp_processrepatassetaction_commit"."repatassetactionid", '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- Silos/RepatAssetAction_InvalidImport
 CREATE TYPE dbo."usp_getrepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "rowno" integer, "shorterrormessage" text, "repatassetactionid" integer, "repatassetactionimportid" integer);
 CREATE FUNCTION dbo."usp_getrepatassetaction_invalidimport"()
@@ -6209,21 +6002,6 @@ RETURNS SETOF dbo."usp_getrepatassetaction_invalidimport_row" LANGUAGE sql STABL
            t."repatassetactionid",
            t."repatassetactionimportid"
     FROM dbo."repatassetaction" t
-    ORDER BY t."repatassetactionid"
-$$;
-
--- Silos/RepatAssetAction_ValidImport
-CREATE TYPE dbo."usp_getrepatassetaction_validimport_row" AS ("assetserialno" text, "rowno" integer, "repatassetactionid" integer, "repatassetactionimportid" integer, "suggestedownerclientid" integer, "suggestedownerclientname" text);
-CREATE FUNCTION dbo."usp_getrepatassetaction_validimport"("repatassetactionid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatassetaction_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."rowno",
-           t."repatassetactionid",
-           t."repatassetactionimportid",
-           t."suggestedownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
-    FROM dbo."repatassetaction" t
-    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
     ORDER BY t."repatassetactionid"
 $$;
 
@@ -6269,32 +6047,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAssetActionImport
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/RepatAssetActionImport_Delete
-CREATE FUNCTION dbo."usp_processrepatassetactionimport_delete"("repatassetactionid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."repatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."repatassetactionid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetActionImport_Delete', NULL, '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/RepatAssetActionImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processrepatassetactionimport_deleteinvalid"("repatassetactionid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."repatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."repatassetactionid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetActionImport_DeleteInvalid', NULL, '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/RepatAssetActionImport_Validate
-CREATE FUNCTION dbo."usp_processrepatassetactionimport_validate"("repatassetactionid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetActionImport_Validate', NULL, '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAssetAllOwner
@@ -6669,22 +6421,6 @@ RETURNS SETOF dbo."usp_getsalesorder_add_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."salesorderid"
 $$;
 
--- Silos/SalesOrder_Cancel
-CREATE FUNCTION dbo."usp_processsalesorder_cancel"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Cancel', "usp_processsalesorder_cancel"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrder_Confirm
-CREATE FUNCTION dbo."usp_processsalesorder_confirm"("salesorderid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Confirm', "usp_processsalesorder_confirm"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrder_ConsignmentRecipientList
 CREATE TYPE dbo."usp_getsalesorder_consignmentrecipientlist_row" AS ("displayname" text, "emailaddress" text, "iscc" boolean, "salesorderid" integer);
 CREATE FUNCTION dbo."usp_getsalesorder_consignmentrecipientlist"("salesorderid" integer DEFAULT NULL)
@@ -6697,27 +6433,6 @@ RETURNS SETOF dbo."usp_getsalesorder_consignmentrecipientlist_row" LANGUAGE sql 
     WHERE ($1 IS NULL OR t."salesorderid" = $1)
     ORDER BY t."salesorderid"
 $$;
-
--- Silos/SalesOrder_Delivery
-CREATE FUNCTION dbo."usp_processsalesorder_delivery"(INOUT "salesorderid" integer DEFAULT NULL, "unloadedweight" numeric DEFAULT NULL, "weighbridgeticketno" integer DEFAULT NULL, "deliverypalletcount" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."salesorder" AS t ("unloadedweight", "weighbridgeticketno", "deliverypalletcount") VALUES ($2, $3, $4) RETURNING t."salesorderid" INTO "usp_processsalesorder_delivery"."salesorderid";
-    ELSE
-        UPDATE dbo."salesorder" AS t SET "unloadedweight" = coalesce($2, t."unloadedweight"), "weighbridgeticketno" = coalesce($3, t."weighbridgeticketno"), "deliverypalletcount" = coalesce($4, t."deliverypalletcount") WHERE t."salesorderid" = $1;
-    END IF;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Delivery', "usp_processsalesorder_delivery"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@UnloadedWeight=' || coalesce($2::text, 'NULL') || ', ' || '@WeighbridgeTicketNo=' || coalesce($3::text, 'NULL') || ', ' || '@DeliveryPalletCount=' || coalesce($4::text, 'NULL') || ', ' || '@Undo=' || coalesce($5::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrder_DisposalReportSent
-CREATE FUNCTION dbo."usp_processsalesorder_disposalreportsent"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_DisposalReportSent', "usp_processsalesorder_disposalreportsent"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrder_List
 CREATE TYPE dbo."usp_getsalesorder_list_row" AS ("canhavedelivery" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "deliverypalletcount" integer, "expectedpalletcount" integer, "filtersalesorderstatusid" integer, "ischargeable" boolean, "isnonconforming" boolean, "loadno" integer, "locationid" integer, "locationname" text, "orderdate" date, "originatorclientid" integer, "originatorclientname" text, "repatriatedfromclientname" text, "salesorderid" integer, "salesorderlinealloriginalassetcount" integer, "salesorderlinecheckedincount" integer, "salesorderloadid" integer, "salesorderno" integer, "salesorderstatusname" text, "salesordertypeid" integer, "salesordertypename" text, "scheduledcollectiondate" date, "shortordernotes" text, "trafficlightid" integer, "unloadedweight" numeric, "weighbridgeticketname" text);
@@ -6795,14 +6510,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Refresh', NULL, NULL);
-END $$;
-
--- Silos/SalesOrder_RepatriationReportSent
-CREATE FUNCTION dbo."usp_processsalesorder_repatriationreportsent"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_RepatriationReportSent', "usp_processsalesorder_repatriationreportsent"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrder_Report
@@ -6891,22 +6598,6 @@ RETURNS SETOF dbo."usp_getsalesorder_search_row" LANGUAGE sql STABLE AS $$
       AND ($3 IS NULL OR t."salesorderid" = $3)
     ORDER BY t."salesorderid"
 $$;
-
--- Silos/SalesOrder_TriageConsignmentReportSent
-CREATE FUNCTION dbo."usp_processsalesorder_triageconsignmentreportsent"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_TriageConsignmentReportSent', "usp_processsalesorder_triageconsignmentreportsent"."salesorderid", '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrder_TriageOriginatorReportSent
-CREATE FUNCTION dbo."usp_processsalesorder_triageoriginatorreportsent"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_TriageOriginatorReportSent', NULL, NULL);
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderAssetType
@@ -7022,22 +6713,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine
-CREATE FUNCTION dbo."usp_savesalesorderline"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."salesorderline" DEFAULT VALUES;
-END $$;
-
--- Silos/SalesOrderLine
-CREATE FUNCTION dbo."usp_deletesalesorderline"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    NULL;  -- nothing the tables hold matches its parameters
-END $$;
-
 -- Silos/SalesOrderLine_AdditionalAsset_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_additionalasset_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_additionalasset_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
@@ -7051,14 +6726,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_additionalasset_reportlist_row" LANGUAG
     WHERE ($3 IS NULL OR t."salesorderid" = $3)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_ApproveAllForDispatch
-CREATE FUNCTION dbo."usp_processsalesorderline_approveallfordispatch"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ApproveAllForDispatch', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@FailureCategoryID=' || coalesce($6::text, 'NULL') || ', ' || '@FilterAssetMatchTypeID=' || coalesce($7::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($8::text, 'NULL') || ', ' || '@IsInStorage=' || coalesce($9::text, 'NULL') || ', ' || '@IsNotInStorage=' || coalesce($10::text, 'NULL') || ', ' || '@LocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($12::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($13::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($14::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($15::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($16::text, 'NULL') || ', ' || '@IsRepatriation=' || coalesce($17::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($18::text, 'NULL') || ', ' || '@ReturnReasonID=' || coalesce($19::text, 'NULL') || ', ' || '@ModelGroupID=' || coalesce($20::text, 'NULL') || ', ' || '@WorkflowTypeID=' || coalesce($21::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($22::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderLine_AssetMatchTypeID
 CREATE TYPE dbo."usp_getsalesorderline_assetmatchtypeid_row" AS ("assetid" integer, "assetid_manufacturerserialno" text, "assetid_moduleserialno" text, "assetmatchtypeid" integer, "assetmatchtypename" text, "assetserialno" text, "assettypeid" integer, "badgeclientid" integer, "compositeassetmodelid" integer, "compositeassettypeid" integer, "compositemanufacturerid" integer, "compositemanufactureyear" integer, "labelclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "compositeconsignmentclientid" integer, "compositesalesorderid" integer, "suggestedownerclientid" integer, "duplicatetext" text);
@@ -7525,23 +7192,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_dispatchapproved_reportlist_row" LANGUA
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_DispatchLayerStockLocationID
-CREATE FUNCTION dbo."usp_processsalesorderline_dispatchlayerstocklocationid"("dispatchlayerstocklocationname" text DEFAULT NULL, "dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, INOUT "stocklocationstatusid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL, "screenconveyormodeid" integer DEFAULT NULL, "screenstockcagestocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "dispatchlayerstocklocationname" = coalesce($1, t."dispatchlayerstocklocationname"), "dispatchpalletstocklocationname" = coalesce($2, t."dispatchpalletstocklocationname"), "locationid" = coalesce($3, t."locationid"), "dispatchorderid" = coalesce($5, t."dispatchorderid"), "stocklocationstatusid" = coalesce($6, t."stocklocationstatusid"), "webuid" = coalesce($7, t."webuid"), "screenconveyormodeid" = coalesce($8, t."screenconveyormodeid"), "screenstockcagestocklocationid" = coalesce($9, t."screenstockcagestocklocationid") WHERE t."salesorderlineid" = $4;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DispatchLayerStockLocationID', "usp_processsalesorderline_dispatchlayerstocklocationid"."salesorderlineid", '@DispatchLayerStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@StockLocationStatusID=' || coalesce($6::text, 'NULL') || ', ' || '@WebUID=' || coalesce($7::text, 'NULL') || ', ' || '@ScreenConveyorModeID=' || coalesce($8::text, 'NULL') || ', ' || '@ScreenStockCageStockLocationID=' || coalesce($9::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_DispatchPalletStockLocationID
-CREATE FUNCTION dbo."usp_processsalesorderline_dispatchpalletstocklocationid"("dispatchorderid" integer DEFAULT NULL, "dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_DispatchPalletStockLocationID', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@StockCageStockLocationID=' || coalesce($4::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_Dispatched_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_dispatched_reportlist_row" AS ("salesorderid" integer, "assettypename" text, "totalassetcount" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_dispatched_reportlist"("salesorderid" integer DEFAULT NULL)
@@ -7670,15 +7320,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE
       AND ($6 IS NULL OR t."salesorderid" = $6)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_ForeignAssetDecision
-CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetdecision"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "foreignassetactiontextid" integer DEFAULT NULL, "foreignassetdecisionid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "suggestedownerclientid" integer DEFAULT NULL, "compositebadgelabelclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "assetmodelid" = coalesce($1, t."assetmodelid"), "assettypeid" = coalesce($2, t."assettypeid"), "consignmentclientid" = coalesce($3, t."consignmentclientid"), "foreignassetactiontextid" = coalesce($4, t."foreignassetactiontextid"), "foreignassetdecisionid" = coalesce($5, t."foreignassetdecisionid"), "servicecontractid" = coalesce($7, t."servicecontractid"), "suggestedownerclientid" = coalesce($8, t."suggestedownerclientid"), "compositebadgelabelclientid" = coalesce($9, t."compositebadgelabelclientid") WHERE t."salesorderlineid" = $6;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetDecision', "usp_processsalesorderline_foreignassetdecision"."salesorderlineid", '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($3::text, 'NULL') || ', ' || '@ForeignAssetActionTextID=' || coalesce($4::text, 'NULL') || ', ' || '@ForeignAssetDecisionID=' || coalesce($5::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($6::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($7::text, 'NULL') || ', ' || '@SuggestedOwnerClientID=' || coalesce($8::text, 'NULL') || ', ' || '@CompositeBadgeLabelClientID=' || coalesce($9::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderLine_ForeignAssetDecisionInProgressList
 CREATE TYPE dbo."usp_getsalesorderline_foreignassetdecisioninprogresslist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "foreignassetactiontext" text, "foreignassetactiontextid" integer, "isselected" boolean, "labelclientname" text, "manufacturername" text, "salesorderlineid" integer, "servicecontractid" integer, "shortforeignassetactiontext" text, "suggestedservicecontractid" integer, "compositebadgelabelclientid" integer);
@@ -8185,15 +7826,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_operativesummarytotallist_row" LANGUAGE
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_OriginalServiceContractID
-CREATE FUNCTION dbo."usp_processsalesorderline_originalservicecontractid"("consignmentclientid" integer DEFAULT NULL, "originalassetmodelid" integer DEFAULT NULL, "originalassettypeid" integer DEFAULT NULL, "originalmanufacturerid" integer DEFAULT NULL, "originalmanufactureyear" integer DEFAULT NULL, "originalservicecontractid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "consignmentclientid" = coalesce($1, t."consignmentclientid"), "originalassetmodelid" = coalesce($2, t."originalassetmodelid"), "originalassettypeid" = coalesce($3, t."originalassettypeid"), "originalmanufacturerid" = coalesce($4, t."originalmanufacturerid"), "originalmanufactureyear" = coalesce($5, t."originalmanufactureyear"), "originalservicecontractid" = coalesce($6, t."originalservicecontractid"), "salesorderid" = coalesce($7, t."salesorderid") WHERE t."salesorderlineid" = $8;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_OriginalServiceContractID', "usp_processsalesorderline_originalservicecontractid"."salesorderlineid", '@ConsignmentClientID=' || coalesce($1::text, 'NULL') || ', ' || '@OriginalAssetModelID=' || coalesce($2::text, 'NULL') || ', ' || '@OriginalAssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@OriginalManufacturerID=' || coalesce($4::text, 'NULL') || ', ' || '@OriginalManufactureYear=' || coalesce($5::text, 'NULL') || ', ' || '@OriginalServiceContractID=' || coalesce($6::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($7::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($8::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_OriginalServiceContractList
 CREATE TYPE dbo."usp_getsalesorderline_originalservicecontractlist_row" AS ("assetserialno" text, "consignmentclientid" integer, "isselected" boolean, "originalassetmodelid" integer, "originalassetmodelname" text, "originalassettypeid" integer, "originalassettypename" text, "originalmanufacturerid" integer, "originalmanufacturername" text, "originalmanufactureyear" integer, "originalservicecontractfullname" text, "salesorderid" integer, "salesorderlineid" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_originalservicecontractlist"("consignmentclientid" integer DEFAULT NULL, "originalassetmodelid" integer DEFAULT NULL, "originalassettypeid" integer DEFAULT NULL, "originalmanufacturerid" integer DEFAULT NULL, "originalmanufactureyear" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
@@ -8580,15 +8212,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatassetactiontext_row" LANGUAGE sql 
     WHERE ($1 IS NULL OR t."clientid" = $1)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_RepatAssetDecision
-CREATE FUNCTION dbo."usp_processsalesorderline_repatassetdecision"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "repatassetactiontextid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "assetmodelid" = coalesce($1, t."assetmodelid"), "assettypeid" = coalesce($2, t."assettypeid"), "ownerclientid" = coalesce($3, t."ownerclientid"), "repatassetactiontextid" = coalesce($4, t."repatassetactiontextid"), "repatassetdecisionid" = coalesce($5, t."repatassetdecisionid"), "servicecontractid" = coalesce($7, t."servicecontractid"), "clientinvoicegroupid" = coalesce($8, t."clientinvoicegroupid"), "clientinvoicegrouptypeid" = coalesce($9, t."clientinvoicegrouptypeid"), "consignmentclientid" = coalesce($10, t."consignmentclientid") WHERE t."salesorderlineid" = $6;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_RepatAssetDecision', "usp_processsalesorderline_repatassetdecision"."salesorderlineid", '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($3::text, 'NULL') || ', ' || '@RepatAssetActionTextID=' || coalesce($4::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($5::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($6::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($7::text, 'NULL') || ', ' || '@ClientInvoiceGroupID=' || coalesce($8::text, 'NULL') || ', ' || '@ClientInvoiceGroupTypeID=' || coalesce($9::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($10::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderLine_RepatAssetDecisionInProgressList
 CREATE TYPE dbo."usp_getsalesorderline_repatassetdecisioninprogresslist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "labelclientname" text, "manufacturername" text, "ownerclientid" integer, "repatassetactiontext" text, "repatassetactiontextid" integer, "salesorderlineid" integer, "servicecontractid" integer, "servicecontractname" text, "shortrepatassetactiontext" text, "suggestedservicecontractid" integer);
@@ -9188,14 +8811,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_triageasset_reportlist_row" LANGUAGE sq
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_UndoApproveAllForDispatch
-CREATE FUNCTION dbo."usp_processsalesorderline_undoapproveallfordispatch"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchapproveddate" date DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoApproveAllForDispatch', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@DispatchApprovedDate=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@IsInStorage=' || coalesce($6::text, 'NULL') || ', ' || '@IsNotInStorage=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@RepatAssetDecisionID=' || coalesce($11::text, 'NULL') || ', ' || '@HandlingUnitStockLocationName=' || coalesce($12::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($13::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($14::text, 'NULL') || ', ' || '@StockLocationName=' || coalesce($15::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_UndoDispatchApprovalList
 CREATE TYPE dbo."usp_getsalesorderline_undodispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "dispatchapproveddate" date, "isinstorage" boolean, "isnotinstorage" boolean, "isselected" boolean, "locationid" integer, "locationname" text, "manufacturerid" integer, "manufacturername" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "dispatchorderid" integer, "dispatchapprovedbyuid" integer, "dispatchapproveddatetime" timestamp, "dispatchapproveduserinitials" text, "undo" boolean, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "salesorderno" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "consignmentclientid" integer, "consignmentclientname" text, "dispatchapprovedstatusname" text, "stocklocationfullname" text, "stocklocationname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_undodispatchapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchapproveddate" date DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "dispatchapprovedbyuid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
@@ -9274,15 +8889,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UndoRepatAssetDecision', "usp_processsalesorderline_undorepatassetdecision"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_UpdateOwnerClient
-CREATE FUNCTION dbo."usp_processsalesorderline_updateownerclient"("newownerclientid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderline" AS t SET "newownerclientid" = coalesce($1, t."newownerclientid") WHERE t."salesorderlineid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UpdateOwnerClient', "usp_processsalesorderline_updateownerclient"."salesorderlineid", '@NewOwnerClientID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($2::text, 'NULL'));
 END $$;
 
 -- Silos/SalesOrderLine_UpdateServiceContract
@@ -9394,26 +9000,6 @@ RETURNS SETOF dbo."usp_getsalesorderload_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
     ORDER BY t."salesorderloadid"
 $$;
-
--- Silos/SalesOrderLoad
-CREATE FUNCTION dbo."usp_savesalesorderload"("drivername" text DEFAULT NULL, "haulierbookingref" text DEFAULT NULL, "haulierid" integer DEFAULT NULL, "loadtypeid" integer DEFAULT NULL, "notes" text DEFAULT NULL, INOUT "salesorderloadid" integer DEFAULT NULL, "vehiclereg" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $6 IS NULL OR $6 = 0 THEN
-        INSERT INTO dbo."salesorderload" AS t ("drivername", "haulierbookingref", "haulierid", "loadtypeid", "notes", "vehiclereg") VALUES ($1, $2, $3, $4, $5, $7) RETURNING t."salesorderloadid" INTO "usp_savesalesorderload"."salesorderloadid";
-    ELSE
-        UPDATE dbo."salesorderload" AS t SET "drivername" = $1, "haulierbookingref" = $2, "haulierid" = $3, "loadtypeid" = $4, "notes" = $5, "vehiclereg" = $7 WHERE t."salesorderloadid" = $6;
-    END IF;
-END $$;
-
--- Silos/SalesOrderLoad_Cancel
-CREATE FUNCTION dbo."usp_processsalesorderload_cancel"("salesorderloadid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLoad_Cancel', "usp_processsalesorderload_cancel"."salesorderloadid", '@SalesOrderLoadID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderLoad_List
 CREATE TYPE dbo."usp_getsalesorderload_list_row" AS ("drivername" text, "filtersalesorderid" integer, "haulierbookingref" text, "haulierid" integer, "hauliername" text, "hauliertypeid" integer, "lastupdatedtext" text, "loadno" integer, "loadtypeid" integer, "loadtypename" text, "salesordercount" integer, "salesorderloadid" integer, "vehiclereg" text, "filterconsignmentclientid" integer, "salesorderloadstatusname" text, "trafficlightid" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "hauliertypename" text, "filtersalesorderloadstatusid" integer, "originatorclientnametext" text);
@@ -9532,67 +9118,6 @@ BEGIN
     DELETE FROM dbo."salesordertransferline" t WHERE t."salesordertransferlineid" = $1;
 END $$;
 
--- Silos/SalesOrderTransferLine_Add
-CREATE FUNCTION dbo."usp_processsalesordertransferline_add"("salesorderid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."salesordertransferline" AS t ("salesorderid", "salesorderlineid") VALUES ($1, $2);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_Add', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLine_Add
-CREATE FUNCTION dbo."usp_processsalesordertransferline_commit"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_Commit', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLine_Add
-CREATE FUNCTION dbo."usp_processsalesordertransferline_delete"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesordertransferline" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_Delete', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLine_AddAllRepatriation
-CREATE FUNCTION dbo."usp_processsalesordertransferline_addallrepatriation"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."salesordertransferline" AS t ("assetmodelid", "assetserialno", "assettypeid", "currentsalesorderid", "currentservicecontractid", "filterassetstatusid", "locationid", "manufacturerid", "salesorderid", "ownerclientid", "consignmentclientid", "criticalfailurecategoryid") VALUES ($1, $2, $3, $4, $5, $6, $7, $8, $9, $11, $12, $13);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_AddAllRepatriation', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@CurrentSalesOrderID=' || coalesce($4::text, 'NULL') || ', ' || '@CurrentServiceContractID=' || coalesce($5::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($6::text, 'NULL') || ', ' || '@LocationID=' || coalesce($7::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($8::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($9::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($10::text, 'NULL') || ', ' || '@OwnerClientID=' || coalesce($11::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($12::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($13::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLine_AddAllServiceContract
-CREATE FUNCTION dbo."usp_processsalesordertransferline_addallservicecontract"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."salesordertransferline" AS t ("assetmodelid", "assetserialno", "assettypeid", "consignmentclientid", "currentsalesorderid", "currentservicecontractid", "filterassetstatusid", "locationid", "manufacturerid", "salesorderid", "criticalfailurecategoryid") VALUES ($1, $2, $3, $4, $5, $6, $7, $8, $9, $10, $12);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_AddAllServiceContract', NULL, '@AssetModelID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeID=' || coalesce($3::text, 'NULL') || ', ' || '@ConsignmentClientID=' || coalesce($4::text, 'NULL') || ', ' || '@CurrentSalesOrderID=' || coalesce($5::text, 'NULL') || ', ' || '@CurrentServiceContractID=' || coalesce($6::text, 'NULL') || ', ' || '@FilterAssetStatusID=' || coalesce($7::text, 'NULL') || ', ' || '@LocationID=' || coalesce($8::text, 'NULL') || ', ' || '@ManufacturerID=' || coalesce($9::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($10::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($11::text, 'NULL') || ', ' || '@CriticalFailureCategoryID=' || coalesce($12::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLine_InvalidImport
-CREATE TYPE dbo."usp_getsalesordertransferline_invalidimport_row" AS ("assetserialno" text, "assettypename" text, "errormessage" text, "rowno" integer, "salesorderid" integer, "shorterrormessage" text, "importtransferorderlineid" integer, "servicecontractname" text);
-CREATE FUNCTION dbo."usp_getsalesordertransferline_invalidimport"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesordertransferline_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."errormessage",
-           t."rowno",
-           t."salesorderid",
-           t."shorterrormessage",
-           t."importtransferorderlineid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
-    FROM dbo."salesordertransferline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesordertransferlineid"
-$$;
-
 -- Silos/SalesOrderTransferLine_List
 CREATE TYPE dbo."usp_getsalesordertransferline_list_row" AS ("assettype" text, "breakdescription" text, "id" integer, "importid" integer, "linecreatedby" text, "linecreateddate" date, "linemodifiedby" text, "linemodifieddate" date, "newassetlifeenddate" date, "newassetowner" text, "newassetstocklocation" text, "newassetstocklocationcategory" text, "newservicecontract" text, "serialno" text, "systemstatus" text, "canblankbreakdescription" boolean, "canblanknewassetlifeenddate" boolean, "canblanknewassetowner" boolean, "canblanknewassetstocklocation" boolean, "canblanknewassetstocklocationcategory" boolean, "canblanknewservicecontract" boolean, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "manufacturername" text, "ownerclientname" text, "salesorderid" integer, "salesorderno" integer, "salesordertransferlineid" integer, "servicecontractid" integer, "transferfromsalesorderlineid" integer, "assettypeid" integer, "assetid" integer, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "hastransfertoservicecontract" boolean, "assetmodelid" integer, "suggestedownerclientid" integer, "stocklayerstocklocationfullname" text, "suggestedownerclientname" text, "transfertoservicecontractname" text);
 CREATE FUNCTION dbo."usp_getsalesordertransferline_list"("salesorderid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL)
@@ -9646,42 +9171,9 @@ RETURNS SETOF dbo."usp_getsalesordertransferline_list_row" LANGUAGE sql STABLE A
     ORDER BY t."salesordertransferlineid"
 $$;
 
--- Silos/SalesOrderTransferLine_ValidImport
-CREATE FUNCTION dbo."usp_getsalesordertransferline_validimport"()
-RETURNS SETOF dbo."salesordertransferline" LANGUAGE sql STABLE AS $$
-    SELECT t.* FROM dbo."salesordertransferline" t
-    ORDER BY t."salesordertransferlineid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderTransferLineImport
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/SalesOrderTransferLineImport_Delete
-CREATE FUNCTION dbo."usp_processsalesordertransferlineimport_delete"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesordertransferlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLineImport_Delete', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLineImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processsalesordertransferlineimport_deleteinvalid"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesordertransferlineimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."salesorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLineImport_DeleteInvalid', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderTransferLineImport_Validate
-CREATE FUNCTION dbo."usp_processsalesordertransferlineimport_validate"("salesorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLineImport_Validate', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderType
@@ -9841,14 +9333,6 @@ BEGIN
     ELSE
         UPDATE dbo."servicecontract" AS t SET "isassetmodelreq" = coalesce($2, false), "isbadgeclientreq" = coalesce($3, false), "islabelclientreq" = coalesce($4, false), "ismanufacturerserialnoreq" = coalesce($5, false), "ismoduleserialnoreq" = coalesce($6, false), "isautodestructionapprovedoncheckin" = coalesce($7, false), "ischeckinphotoreq" = coalesce($8, false), "ismanufacturerreq" = coalesce($9, false), "ismanufactureyearreq" = coalesce($10, false), "isdestructionapprovalduringprocessing" = coalesce($11, false), "isautodestructionapprovedonrepatallownerexpired" = coalesce($12, false), "iscannibaliseparts" = coalesce($13, false), "isinservicetesting" = coalesce($14, false), "isrhd" = coalesce($15, false), "issimrecoveryatdestruction" = coalesce($16, false), "isusecase4" = coalesce($17, false) WHERE t."servicecontractid" = $1;
     END IF;
-END $$;
-
--- Silos/ServiceContract_Confirm
-CREATE FUNCTION dbo."usp_processservicecontract_confirm"("servicecontractid" integer DEFAULT NULL, "undo" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContract_Confirm', "usp_processservicecontract_confirm"."servicecontractid", '@ServiceContractID=' || coalesce($1::text, 'NULL') || ', ' || '@Undo=' || coalesce($2::text, 'NULL'));
 END $$;
 
 -- Silos/ServiceContract_List
@@ -10025,59 +9509,9 @@ END $$;
 -- ServiceContractItemImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ServiceContractItemImport_Delete
-CREATE FUNCTION dbo."usp_processservicecontractitemimport_delete"("servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."servicecontractitemimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."servicecontractid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItemImport_Delete', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ServiceContractItemImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processservicecontractitemimport_deleteinvalid"("servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."servicecontractitemimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."servicecontractid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItemImport_DeleteInvalid', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ServiceContractItemImport_Validate
-CREATE FUNCTION dbo."usp_processservicecontractitemimport_validate"("servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItemImport_Validate', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ServiceContractItem
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ServiceContractItem_Commit
-CREATE FUNCTION dbo."usp_processservicecontractitem_commit"("isremove" boolean DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceContractItem_Commit', NULL, '@IsRemove=' || coalesce($1::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/ServiceContractItem_InvalidImport
-CREATE TYPE dbo."usp_getservicecontractitem_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "importitemid" integer, "rowno" integer, "servicecontractid" integer, "shorterrormessage" text, "assettypename" text);
-CREATE FUNCTION dbo."usp_getservicecontractitem_invalidimport"("servicecontractid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontractitem_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."errormessage",
-           t."importitemid",
-           t."rowno",
-           t."servicecontractid",
-           t."shorterrormessage",
-           t."assettypename"
-    FROM dbo."servicecontractitem" t
-    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
-    ORDER BY t."servicecontractitemid"
-$$;
 
 -- Silos/ServiceContractItem_List
 CREATE TYPE dbo."usp_getservicecontractitem_list_row" AS ("assetserialno" text, "servicecontractid" integer, "servicecontractitemid" integer, "addedtext" text, "removedtext" text, "isactive" boolean, "isnotactive" boolean, "assettypename" text);
@@ -10090,20 +9524,6 @@ RETURNS SETOF dbo."usp_getservicecontractitem_list_row" LANGUAGE sql STABLE AS $
            t."removedtext",
            t."isactive",
            t."isnotactive",
-           t."assettypename"
-    FROM dbo."servicecontractitem" t
-    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
-    ORDER BY t."servicecontractitemid"
-$$;
-
--- Silos/ServiceContractItem_ValidImport
-CREATE TYPE dbo."usp_getservicecontractitem_validimport_row" AS ("assetserialno" text, "importitemid" integer, "rowno" integer, "servicecontractid" integer, "assettypename" text);
-CREATE FUNCTION dbo."usp_getservicecontractitem_validimport"("servicecontractid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontractitem_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."importitemid",
-           t."rowno",
-           t."servicecontractid",
            t."assettypename"
     FROM dbo."servicecontractitem" t
     WHERE ($1 IS NULL OR t."servicecontractid" = $1)
@@ -10380,23 +9800,6 @@ BEGIN
     DELETE FROM dbo."stocklocation" t WHERE t."stocklocationid" = $1;
 END $$;
 
--- Silos/StockLocation_AddDispatchPallet
-CREATE FUNCTION dbo."usp_processstocklocation_adddispatchpallet"("dispatchorderid" integer DEFAULT NULL, "layercount" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationname" text DEFAULT NULL, INOUT "stocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."stocklocation" AS t ("dispatchorderid", "layercount", "locationid", "parentstocklocationname") VALUES ($1, $2, $3, $4) RETURNING t."stocklocationid" INTO "usp_processstocklocation_adddispatchpallet"."stocklocationid";
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AddDispatchPallet', "usp_processstocklocation_adddispatchpallet"."stocklocationid", '@DispatchOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@LayerCount=' || coalesce($2::text, 'NULL') || ', ' || '@LocationID=' || coalesce($3::text, 'NULL') || ', ' || '@ParentStockLocationName=' || coalesce($4::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($5::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_AssignAllDispatchPalletDispatchLoadID
-CREATE FUNCTION dbo."usp_processstocklocation_assignalldispatchpalletdispatchloadid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_AssignAllDispatchPalletDispatchLoadID', NULL, NULL);
-END $$;
-
 -- Silos/StockLocation_CheckInArea
 CREATE TYPE dbo."usp_getstocklocation_checkinarea_row" AS ("stockcagedefaultlayercount" integer, "stocklocationstocklocationname" text, "locationid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_checkinarea"("locationid" integer DEFAULT NULL)
@@ -10408,30 +9811,6 @@ RETURNS SETOF dbo."usp_getstocklocation_checkinarea_row" LANGUAGE sql STABLE AS 
     WHERE ($1 IS NULL OR t."locationid" = $1)
     ORDER BY t."stocklocationid"
 $$;
-
--- Silos/StockLocation_CloseDispatchPallet
-CREATE FUNCTION dbo."usp_processstocklocation_closedispatchpallet"("undo" boolean DEFAULT NULL, "dispatchpalletstocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CloseDispatchPallet', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchPalletStockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_CompleteDispatchLayer
-CREATE FUNCTION dbo."usp_processstocklocation_completedispatchlayer"("undo" boolean DEFAULT NULL, "dispatchlayerstocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteDispatchLayer', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DispatchLayerStockLocationID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/StockLocation_CompleteDispatchPallet
-CREATE FUNCTION dbo."usp_processstocklocation_completedispatchpallet"("dispatchpalletstocklocationid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_CompleteDispatchPallet', NULL, '@DispatchPalletStockLocationID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/StockLocation_DeliveryPalletLabel
 CREATE TYPE dbo."usp_getstocklocation_deliverypalletlabel_row" AS ("locationname" text, "originatorclientname" text, "salesorderno" integer, "salesordernotext" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationnotext" text, "stocklocationtypename" text, "consignmentclientname" text);
@@ -11720,143 +11099,17 @@ END $$;
 -- UndoDispatchApprovalImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/UndoDispatchApprovalImport_Delete
-CREATE FUNCTION dbo."usp_processundodispatchapprovalimport_delete"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."undodispatchapprovalimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."dispatchorderid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApprovalImport_Delete', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/UndoDispatchApprovalImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processundodispatchapprovalimport_deleteinvalid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    NULL;  -- nothing the tables hold matches its parameters
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApprovalImport_DeleteInvalid', NULL, NULL);
-END $$;
-
--- Silos/UndoDispatchApprovalImport_Validate
-CREATE FUNCTION dbo."usp_processundodispatchapprovalimport_validate"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApprovalImport_Validate', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- UndoDispatchApproval
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/UndoDispatchApproval_Commit
-CREATE FUNCTION dbo."usp_processundodispatchapproval_commit"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoDispatchApproval_Commit', NULL, '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/UndoDispatchApproval_InvalidImport
-CREATE TYPE dbo."usp_getundodispatchapproval_invalidimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text, "undodispatchapprovalimportid" integer);
-CREATE FUNCTION dbo."usp_getundodispatchapproval_invalidimport"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getundodispatchapproval_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."dispatchorderid",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage",
-           t."undodispatchapprovalimportid"
-    FROM dbo."undodispatchapproval" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
-    ORDER BY t."undodispatchapprovalid"
-$$;
-
--- Silos/UndoDispatchApproval_ValidImport
-CREATE TYPE dbo."usp_getundodispatchapproval_validimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "rowno" integer, "undodispatchapprovalimportid" integer);
-CREATE FUNCTION dbo."usp_getundodispatchapproval_validimport"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getundodispatchapproval_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."dispatchorderid",
-           t."rowno",
-           t."undodispatchapprovalimportid"
-    FROM dbo."undodispatchapproval" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
-    ORDER BY t."undodispatchapprovalid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- UndoRepatAssetActionImport
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/UndoRepatAssetActionImport_Delete
-CREATE FUNCTION dbo."usp_processundorepatassetactionimport_delete"("ownerclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."undorepatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."ownerclientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetActionImport_Delete', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/UndoRepatAssetActionImport_DeleteInvalid
-CREATE FUNCTION dbo."usp_processundorepatassetactionimport_deleteinvalid"("ownerclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."undorepatassetactionimport" t WHERE ($1 IS NOT NULL) AND ($1 IS NULL OR t."ownerclientid" = $1);
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetActionImport_DeleteInvalid', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/UndoRepatAssetActionImport_Validate
-CREATE FUNCTION dbo."usp_processundorepatassetactionimport_validate"("ownerclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetActionImport_Validate', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- UndoRepatAssetAction
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/UndoRepatAssetAction_Commit
-CREATE FUNCTION dbo."usp_processundorepatassetaction_commit"("ownerclientid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessUndoRepatAssetAction_Commit', NULL, '@OwnerClientID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/UndoRepatAssetAction_InvalidImport
-CREATE TYPE dbo."usp_getundorepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "ownerclientid" integer, "rowno" integer, "shorterrormessage" text, "undorepatassetactionimportid" integer);
-CREATE FUNCTION dbo."usp_getundorepatassetaction_invalidimport"("ownerclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getundorepatassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."errormessage",
-           t."ownerclientid",
-           t."rowno",
-           t."shorterrormessage",
-           t."undorepatassetactionimportid"
-    FROM dbo."undorepatassetaction" t
-    WHERE ($1 IS NULL OR t."ownerclientid" = $1)
-    ORDER BY t."undorepatassetactionid"
-$$;
-
--- Silos/UndoRepatAssetAction_ValidImport
-CREATE TYPE dbo."usp_getundorepatassetaction_validimport_row" AS ("assetserialno" text, "assetstatusname" text, "ownerclientid" integer, "repatassetdecisionname" text, "rowno" integer, "undorepatassetactionimportid" integer);
-CREATE FUNCTION dbo."usp_getundorepatassetaction_validimport"("ownerclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getundorepatassetaction_validimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."assetstatusname",
-           t."ownerclientid",
-           t."repatassetdecisionname",
-           t."rowno",
-           t."undorepatassetactionimportid"
-    FROM dbo."undorepatassetaction" t
-    WHERE ($1 IS NULL OR t."ownerclientid" = $1)
-    ORDER BY t."undorepatassetactionid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- VATRate
