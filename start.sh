@@ -1,16 +1,19 @@
 #!/usr/bin/env bash
 # Starts the program with the stand-ins it needs: builds everything, builds and starts the database
-# (database/setup.sh), the SQL Server, security web service and scheduler stand-ins on loopback,
+# (database/setup.sh), the SQL Server, security web service and scheduler stand-ins and the SFTP server
+# (stubs/Sftp) on loopback,
 # points the app instance at them, then runs the program (under Xvfb where there is no display).
 set -euo pipefail
 cd "$(dirname "$0")"
 PGPORT="${GALROREN_PGPORT:-54320}" SQLPORT="${GALROREN_SQLPORT:-14330}" SECPORT="${GALROREN_SECURITY_PORT:-54380}"
+SFTPPORT="${GALROREN_SFTP_PORT:-54322}"
 dotnet build GALROREN.slnx -nologo -v q >/dev/null
-database/setup.sh --port "$PGPORT" --security-port "$SECPORT"
+database/setup.sh --port "$PGPORT" --security-port "$SECPORT" --sftp-port "$SFTPPORT"
+stubs/Sftp/sftp.sh --port "$SFTPPORT" || echo "start.sh: no SFTP server (stubs/Sftp/sftp.sh needs root)" >&2
 mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe --port "$SQLPORT" --pg-port "$PGPORT" & sql=$!
 mono stubs/SecurityWebService/bin/Debug/net48/SecurityWebService.exe --port "$SECPORT" --pg-port "$PGPORT" & sec=$!
 export LANG=en_GB.UTF-8 MONO_IOMAP=all GALROREN_DBSERVER="127.0.0.1,$SQLPORT" GALROREN_SECURITYWEBSERVICEURL="http://127.0.0.1:$SECPORT/"
 mono stubs/Scheduler/bin/Debug/net48/Scheduler.exe & sch=$!
-trap 'kill $sql $sec $sch 2>/dev/null' EXIT
+trap 'kill $sql $sec $sch 2>/dev/null; stubs/Sftp/sftp.sh --stop 2>/dev/null' EXIT
 if [ -n "${DISPLAY:-}" ]; then x=""; else x="xvfb-run -a -s '-screen 0 1600x1000x24'"; fi
 eval $x mono 004_GALRORENMainScreens/src/bin/Debug/net48/GALROREN.Main.Screens.exe

@@ -5,7 +5,7 @@
 #
 #   database/setup.sh [--datadir DIR] [--port PORT] [--database NAME] [--user NAME] [--password PW]
 #                     [--security-host HOST] [--security-port PORT] [--service-password PW]
-#                     [--scheduler-password PW]
+#                     [--scheduler-password PW] [--sftp-port PORT]
 #                     [--smtp-host HOST] [--smtp-port PORT] [--blob-url URL] [--blob-account NAME] [--blob-key KEY]
 #                     [--blob-container NAME] [--reset] [--stop]
 #
@@ -27,6 +27,8 @@
 #   --smtp-host, --smtp-port
 #                       the SMTP server the e-mails go to (GALROREN_SMTP_HOST / GALROREN_SMTP_PORT, default
 #                       127.0.0.1 / 54325, e.g. python3 -m aiosmtpd); kept in RemoteServer 1, 9, 10 and 13
+#   --sftp-port         the SFTP server on 127.0.0.1 (stubs/Sftp/sftp.sh; GALROREN_SFTP_PORT, default 54322, its login
+#                       GALROREN_SFTP_USER / GALROREN_SFTP_PASSWORD); kept in RemoteServer 11 and 12
 #   --blob-url, --blob-account, --blob-key, --blob-container
 #                       the blob storage service (GALROREN_BLOB_URL / _ACCOUNT / _KEY / _CONTAINER, default
 #                       azurite's on 127.0.0.1:10000 with its development account, container galroren);
@@ -48,6 +50,7 @@ SECURITY_PORT="${GALROREN_SECURITY_PORT:-54380}"
 SERVICE_PASSWORD="${GALROREN_SERVICE_PASSWORD:-SecurityService#1}"
 SCHEDULER_PASSWORD="${GALROREN_SCHEDULER_PASSWORD:-Scheduler#1}"
 SMTP_HOST="${GALROREN_SMTP_HOST:-127.0.0.1}"
+SFTP_PORT="${GALROREN_SFTP_PORT:-54322}"
 SMTP_PORT="${GALROREN_SMTP_PORT:-54325}"
 BLOB_URL="${GALROREN_BLOB_URL:-http://127.0.0.1:10000/devstoreaccount1}"
 BLOB_ACCOUNT="${GALROREN_BLOB_ACCOUNT:-devstoreaccount1}"
@@ -68,6 +71,7 @@ while [ $# -gt 0 ]; do
         --service-password) SERVICE_PASSWORD="$2"; shift 2 ;;
         --scheduler-password) SCHEDULER_PASSWORD="$2"; shift 2 ;;
         --smtp-host) SMTP_HOST="$2"; shift 2 ;;
+        --sftp-port) SFTP_PORT="$2"; shift 2 ;;
         --smtp-port) SMTP_PORT="$2"; shift 2 ;;
         --blob-url) BLOB_URL="$2"; shift 2 ;;
         --blob-account) BLOB_ACCOUNT="$2"; shift 2 ;;
@@ -75,7 +79,7 @@ while [ $# -gt 0 ]; do
         --blob-container) BLOB_CONTAINER="$2"; shift 2 ;;
         --reset) RESET=1; shift ;;
         --stop) STOP=1; shift ;;
-        -h|--help) sed -n '2,37p' "$0"; exit 0 ;;
+        -h|--help) sed -n '2,39p' "$0"; exit 0 ;;
         *) echo "setup.sh: unknown option $1" >&2; exit 2 ;;
     esac
 done
@@ -187,7 +191,8 @@ SQL_FILES=()
 for f in "$HERE"/sql/*.sql; do SQL_FILES+=(-f "$f"); done
 psql_su -d "$DATABASE" -1 -v app_user="$APP_USER" -v app_display_name="Administrator" \
         -v security_host="$SECURITY_HOST" -v security_port="$SECURITY_PORT" \
-        -v smtp_host="$SMTP_HOST" -v smtp_port="$SMTP_PORT" -v blob_url="$BLOB_URL" \
+        -v smtp_host="$SMTP_HOST" -v smtp_port="$SMTP_PORT" -v blob_url="$BLOB_URL" -v sftp_port="$SFTP_PORT" \
+        -v sftp_user="${GALROREN_SFTP_USER:-galrorensftp}" -v sftp_password="${GALROREN_SFTP_PASSWORD:-Sftp#2024}" \
         -v blob_account="$BLOB_ACCOUNT" -v blob_key="$BLOB_KEY" -v blob_container="$BLOB_CONTAINER" \
         -c "SET client_min_messages = warning" -c "SET ROLE galroren_dbo" "${SQL_FILES[@]}" \
         -f - <<'SQL'

@@ -537,7 +537,10 @@ Public Class TdsSession
       Case TdsType.TIMEN : t = NpgsqlTypes.NpgsqlDbType.Time
       Case TdsType.GUIDTYPE : t = NpgsqlTypes.NpgsqlDbType.Uuid
       Case TdsType.BIGVARBIN, TdsType.BIGBINARY : t = NpgsqlTypes.NpgsqlDbType.Bytea
-      Case Else : t = NpgsqlTypes.NpgsqlDbType.Text
+      Case Else
+        t = NpgsqlTypes.NpgsqlDbType.Text
+        ' SQL Server takes text holding U+0000 (e.g. FileInfoHelper's checksum); PostgreSQL refuses it, so it is dropped.
+        If TypeOf np.Value Is String Then np.Value = DirectCast(np.Value, String).Replace(ChrW(0), "")
     End Select
     np.NpgsqlDbType = t
     Return np

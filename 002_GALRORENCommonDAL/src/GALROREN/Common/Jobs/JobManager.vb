@@ -21,7 +21,7 @@ Namespace Global.GALROREN.Common.Jobs
     ''' <summary>
     ''' Runs the job of the given definition (or of the DBScheduleJob row jobID names). With a
     ''' parameter text it replaces the row's own. The run is recorded in the event log under the
-    ''' user's name and the result's text is saved as its notes.
+    ''' user's name, the result's text is saved as its notes and the event ends with the result's status.
     ''' </summary>
     Public Shared Function Execute(jobID As Integer?, jobDefID As Integer?, schedulerID As Integer?, scheduleID As Integer?, scheduleDateTime As Date?,
                                    eventLogID As Integer?, isSchedule As Boolean?, parameterText As String, dbUserID As Integer?) As JobExecutionResult
@@ -51,7 +51,10 @@ Namespace Global.GALROREN.Common.Jobs
       Dim job As BaseJob = CType(Activator.CreateInstance(jobType, jobExecution), BaseJob)
       Dim result As JobExecutionResult = job.TryExecute(eventLogID)
 
-      If eventLogID.HasValue Then APSV.DataLayer.EventLog_Notes.Save(eventLogID, result.ResultText())
+      If eventLogID.HasValue Then
+        APSV.DataLayer.EventLog_Notes.Save(eventLogID, result.ResultText())
+        APSV.DataLayer.EventLog_Complete.Execute(eventLogID, result.Result, result.IsCriticalError)
+      End If
 
       Return result
 

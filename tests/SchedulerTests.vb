@@ -1,0 +1,209 @@
+' The jobs' host: the scheduler stand-in (stubs/Scheduler) running what a screen queued, and one job of each
+' family (ExecProc, e-mail, SFTP files) through JobManager.Execute as the stand-in runs it, against the SMTP
+' sink and azurite of HostsFixture and the SFTP server of stubs/Sftp/sftp.sh.
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.DAL.Constants.Enums
+Imports GALROREN.Common.Jobs
+Imports Microsoft.Data.SqlClient
+Imports Xunit
+
+''' <summary>The SFTP server (stubs/Sftp/sftp.sh) on a free loopback port, stopped at the end.</summary>
+Public Class SftpFixture
+  Implements IDisposable
+
+  Public ReadOnly Property Dir As String = Path.Combine(Path.GetTempPath(), "sftptest-" & Guid.NewGuid().ToString("N"))
+  Public ReadOnly Property Port As Integer
+
+  Public Sub New()
+    Dim l As New TcpListener(IPAddress.Loopback, 0)
+    l.Start()
+    Port = CType(l.LocalEndpoint, IPEndPoint).Port
+    l.Stop()
+    Run($"--dir ""{Dir}"" --port {Port}")
+  End Sub
+
+  Private Shared Sub Run(args As String)
+    Dim dir = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+    While Not File.Exists(Path.Combine(dir.FullName, "stubs", "Sftp", "sftp.sh"))
+      dir = dir.Parent
+    End While
+    Dim p = Process.Start(New ProcessStartInfo("bash", $"""{Path.Combine(dir.FullName, "stubs", "Sftp", "sftp.sh")}"" {args}") With {
+      .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+    Dim errors = p.StandardError.ReadToEndAsync()
+    p.StandardOutput.ReadToEnd()
+    p.WaitForExit()
+    If p.ExitCode <> 0 Then Throw New Exception($"sftp.sh {args} failed: {errors.Result}")
+  End Sub
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    Try
+      Run($"--dir ""{Dir}"" --stop")
+      Directory.Delete(Dir, True)
+    Catch
+    End Try
+  End Sub
+
+End Class
+
+<Collection("database")>
+Public Class SchedulerTests
+  Implements IClassFixture(Of HostsFixture), IClassFixture(Of SftpFixture)
+
+  Private ReadOnly _db As DatabaseFixture
+  Private ReadOnly _hosts As HostsFixture
+  Private ReadOnly _sftp As SftpFixture
+
+  Public Sub New(db As DatabaseFixture, hosts As HostsFixture, sftp As SftpFixture)
+    _db = db
+    _hosts = hosts
+    _sftp = sftp
+  End Sub
+
+  Private Function Scalar(sql As String, ParamArray values() As Object) As Object
+    Using conn As New SqlConnection($"Data Source=127.0.0.1,{_db.Port};Initial Catalog={DatabaseFixture.Database};User ID={DatabaseFixture.UserName};Password={DatabaseFixture.Password};Encrypt=False")
+      conn.Open()
+      Using cmd As New SqlCommand(sql, conn)
+        For i = 0 To values.Length - 1
+          cmd.Parameters.AddWithValue("@p" & i, values(i))
+        Next
+        Return cmd.ExecuteScalar()
+      End Using
+    End Using
+  End Function
+
+  ''' <summary>The e-mail, blob and SFTP remote servers point at this test's hosts, then a data layer opens.</summary>
+  Private Function OpenDataLayer() As AppDBService
+    Scalar("UPDATE dbo.RemoteServer SET ServerName = '127.0.0.1', Port = @p0 WHERE RemoteServerID IN (1, 9, 10, 13)", _hosts.SmtpPort)
+    Scalar("UPDATE dbo.RemoteServer SET ServerName = @p0, UserName = @p1, LoginPassword = @p2 WHERE RemoteServerID = 5", _hosts.BlobUrl, HostsFixture.BlobAccount, HostsFixture.BlobKey)
+    Scalar("UPDATE dbo.RemoteServer SET Port = @p0 WHERE RemoteServerID IN (11, 12)", _sftp.Port)
+    Dim dal = _db.NewDataLayer()
+    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
+    Return dal
+  End Function
+
+  Private Function RunScheduler() As String
+    Dim dir = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+    While Not Directory.Exists(Path.Combine(dir.FullName, "stubs", "Scheduler"))
+      dir = dir.Parent
+    End While
+    Dim exe = Path.Combine(dir.FullName, "stubs", "Scheduler", "bin", "Debug", "net48", "Scheduler.exe")
+    Dim p = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" --server 127.0.0.1,{_db.Port} --database {DatabaseFixture.Database} --once") With {
+      .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+    Dim errors = p.StandardError.ReadToEndAsync()
+    Dim output = p.StandardOutput.ReadToEnd()
+    Assert.True(p.WaitForExit(120000), "the scheduler did not end")
+    Assert.True(p.ExitCode = 0, output & errors.Result)
+    Return output & errors.Result
+  End Function
+
+  ''' <summary>
+  ''' A job a screen queues (DBSchedule_Immediate, as ClientInvoice.List does) is run once by the scheduler
+  ''' stand-in with the request's parameter text, and logged; a second pass finds nothing left to run.
+  ''' </summary>
+  <Fact>
+  Public Sub SchedulerStandInRunsTheQueuedJobOnce()
+    Dim dal = OpenDataLayer()
+    Scalar("UPDATE dbo.Config SET IsFullValbeTroClientAssetImport = false")
+    Dim queued = dal.DBSchedule_Immediate.Execute(DBScheduleJobDef.ExecProcConfigSetIsFullValbeTroClientAssetImport, "{""isOvernight"":true}")
+    Assert.True(queued.Success, queued.ExtendedErrorMessage)
+    Dim jobID = CInt(DBScheduleJob.ExecProcConfigSetIsFullValbeTroClientAssetImportdrgthnserverDRGTHN)
+
+    Dim output = RunScheduler()
+
+    Assert.Contains($"job {jobID} Success", output)
+    Assert.True(CBool(Scalar("SELECT IsFullValbeTroClientAssetImport FROM dbo.Config")))
+    Assert.Equal(1, CInt(Scalar("SELECT count(*) FROM dbo.EventLog WHERE JobID = @p0 AND EventStatusID = @p1", jobID, CInt(EventStatus.Success))))
+    Scalar("UPDATE dbo.Config SET IsFullValbeTroClientAssetImport = false")
+    Assert.DoesNotContain($"job {jobID}", RunScheduler())
+    Assert.False(CBool(Scalar("SELECT IsFullValbeTroClientAssetImport FROM dbo.Config")))
+    Dim unknown = dal.DBSchedule_Immediate.Execute(99999)
+    Assert.False(unknown.Success)
+  End Sub
+
+  ''' <summary>Address_DeleteOrphans (286): an address no row points to goes, a contact's stays.</summary>
+  <Fact>
+  Public Sub AddressDeleteOrphansDeletesOnlyUnreferencedAddresses()
+    OpenDataLayer()
+    Dim orphan = CInt(Scalar("INSERT INTO dbo.Address (Address1) VALUES ('1 Nowhere Road') RETURNING AddressID"))
+    Dim kept = CInt(Scalar("INSERT INTO dbo.Address (Address1) VALUES ('2 Contact Street') RETURNING AddressID"))
+    Scalar("INSERT INTO dbo.Contact (ContactName, AddressID) VALUES ('Kept', @p0)", kept)
+
+    Dim result = JobManager.Execute(Nothing, DBScheduleJobDef.ExecProcAddressDeleteOrphans, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+
+    Assert.True(result.Result = EventStatus.Success, result.JobErrorMessage)
+    Assert.Contains("orphan address(es) deleted", result.ResultText())
+    Assert.Equal(0, CInt(Scalar("SELECT count(*) FROM dbo.Address WHERE AddressID = @p0", orphan)))
+    Assert.Equal(1, CInt(Scalar("SELECT count(*) FROM dbo.Address WHERE AddressID = @p0", kept)))
+  End Sub
+
+  ''' <summary>
+  ''' ForeignAssetConsignmentClientEmailer (638): the consignment client with new foreign assets and a recipient
+  ''' gets one e-mail listing them, the lines are marked sent, and the next run sends nothing.
+  ''' </summary>
+  <Fact>
+  Public Sub ForeignAssetConsignmentEmailerSendsEachClientOnce()
+    Dim suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim clientID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", "Consignee " & suffix))
+    Dim silentID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", "No Recipient " & suffix))
+    Scalar("INSERT INTO dbo.Contact (ClientID, ContactName, EmailAddress, IsActive, IsForeignAssetRecipient) VALUES (@p0, 'Goods In', @p1, true, true)",
+           clientID, $"goods-{suffix}@example.test")
+    Dim sql = "INSERT INTO dbo.SalesOrderLine (AssetSerialNo, ConsignmentClientID, ForeignAssetStatusID) VALUES (@p0, @p1, 1) RETURNING SalesOrderLineID"
+    Dim line = CInt(Scalar(sql, "FA" & suffix, clientID))
+    Dim silent = CInt(Scalar(sql, "NR" & suffix, silentID))
+    OpenDataLayer()
+    Dim before = _hosts.Messages().Count
+
+    Dim result = JobManager.Execute(Nothing, DBScheduleJobDef.CustomForeignAssetConsignmentClientEmailer, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+
+    Assert.True(result.Result = EventStatus.Success, result.JobErrorMessage)
+    Dim messages = _hosts.Messages().Skip(before).ToList()
+    Assert.Single(messages)
+    Assert.Contains($"goods-{suffix}@example.test", messages(0))
+    Assert.Contains("Subject: Foreign Assets (Pending) - Consignee " & suffix, messages(0))
+    Assert.Equal(CInt(ForeignAssetStatus.ConsignmentEmailSent), CInt(Scalar("SELECT ForeignAssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", line)))
+    Assert.Equal(CInt(ForeignAssetStatus.ConsignmentEmailNotSent), CInt(Scalar("SELECT ForeignAssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", silent)))
+
+    Dim again = JobManager.Execute(Nothing, DBScheduleJobDef.CustomForeignAssetConsignmentClientEmailer, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(again.Result = EventStatus.Success, again.JobErrorMessage)
+    Threading.Thread.Sleep(500)
+    Assert.Equal(before + 1, _hosts.Messages().Count)
+  End Sub
+
+  ''' <summary>
+  ''' AssetCheckInFileImport (250): the conveyor's photo folder on the SFTP server (RemoteServer 11) goes into blob
+  ''' storage as the check-in's files and the folder is removed; a folder no check-in knows is removed too.
+  ''' </summary>
+  <Fact>
+  Public Sub AssetCheckInFileImportMovesTheConveyorPhotosIntoBlobStorage()
+    Dim suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
+    OpenDataLayer()
+    Dim clientID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", "Conveyor " & suffix))
+    Dim line = CInt(Scalar("INSERT INTO dbo.SalesOrderLine (AssetSerialNo, ConsignmentClientID) VALUES (@p0, @p1) RETURNING SalesOrderLineID", "CV" & suffix, clientID))
+    Dim checkIn = CInt(Scalar("INSERT INTO dbo.AssetCheckIn (UniqueIdentifier, ConsignmentClientID, SalesOrderLineID, IsComplete) VALUES (@p0, @p1, @p2, false) RETURNING AssetCheckInID",
+                              "ci-" & suffix, clientID, line))
+    Dim sftp As New GALROREN.Common.Helpers.SFTPHelper.SFTPHelper(RemoteServer.ConveyorSFTP)
+    For Each name In {$"ci-{suffix}/front.jpg", $"ci-{suffix}/back.jpg", $"unknown-{suffix}/side.jpg"}
+      Dim local = Path.Combine(Path.GetTempPath(), Path.GetFileName(name))
+      File.WriteAllText(local, "photo " & name)
+      Dim upload = sftp.UploadFile(local, name, True)
+      Assert.False(upload.IsCriticalError, upload.CriticalErrorMessage)
+    Next
+    sftp.Disconnect()
+    Dim conveyor = Path.Combine(_sftp.Dir, "files", "conveyor")
+    Assert.True(File.Exists(Path.Combine(conveyor, $"ci-{suffix}", "front.jpg")))
+
+    Dim result = JobManager.Execute(Nothing, DBScheduleJobDef.CustomAssetCheckInFileImport, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+
+    Assert.False(result.IsCriticalError, result.ResultText())
+    Assert.Equal(2, CInt(Scalar("SELECT count(*) FROM dbo.AssetCheckInFile f JOIN dbo.FileRef r ON r.FileRefID = f.FileRefID WHERE f.AssetCheckInID = @p0", checkIn)))
+    Assert.False(Directory.Exists(Path.Combine(conveyor, $"ci-{suffix}")))
+    Assert.False(Directory.Exists(Path.Combine(conveyor, $"unknown-{suffix}")))
+    Dim blobs = New GALROREN.Common.Helpers.BlobStorageHelper().GetBlobList().Item2
+    Dim fileRefID = CInt(Scalar("SELECT min(FileRefID) FROM dbo.AssetCheckInFile WHERE AssetCheckInID = @p0", checkIn))
+    Assert.Contains(fileRefID.ToString(), blobs)
+  End Sub
+
+End Class
