@@ -6,10 +6,13 @@ set -euo pipefail
 cd "$(dirname "$0")"
 PGPORT="${GALROREN_PGPORT:-54320}" SQLPORT="${GALROREN_SQLPORT:-14330}" SECPORT="${GALROREN_SECURITY_PORT:-54380}"
 dotnet build GALROREN.slnx -nologo -v q >/dev/null
+bash stubs/Desktop/printer.sh || echo "no label printer (CUPS): printing will fail" >&2
 database/setup.sh --port "$PGPORT" --security-port "$SECPORT"
 mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe --port "$SQLPORT" --pg-port "$PGPORT" & sql=$!
 mono stubs/SecurityWebService/bin/Debug/net48/SecurityWebService.exe --port "$SECPORT" --pg-port "$PGPORT" & sec=$!
 trap 'kill $sql $sec 2>/dev/null' EXIT
+# the desktop's opener and capture apps (stubs/Desktop) are found on the PATH
+export PATH="$PWD/stubs/Desktop/bin/Debug/net48/path:$PATH"
 export LANG=en_GB.UTF-8 MONO_IOMAP=all GALROREN_DBSERVER="127.0.0.1,$SQLPORT" GALROREN_SECURITYWEBSERVICEURL="http://127.0.0.1:$SECPORT/"
 if [ -n "${DISPLAY:-}" ]; then x=""; else x="xvfb-run -a -s '-screen 0 1600x1000x24'"; fi
 eval $x mono 004_GALRORENMainScreens/src/bin/Debug/net48/GALROREN.Main.Screens.exe

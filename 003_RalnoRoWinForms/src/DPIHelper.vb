@@ -6,6 +6,8 @@ Public Module DPIHelper
         Get
             ' A window handle of zero gives a Graphics for the whole screen.
             Using GraphicsObject As Graphics = Graphics.FromHwnd(IntPtr.Zero)
+                ' Mono's gdi32 (libgdiplus) has no GetDeviceCaps: there the screen's own DPI tells.
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then Return GraphicsObject.DpiX = 96
                 Dim hdc As IntPtr = GraphicsObject.GetHdc
                 Dim horizontalResolution As Integer = GetDeviceCaps(hdc, DeviceCaps.HORZRES)
                 Dim desktopHorizontalResolution As Integer = GetDeviceCaps(hdc, DeviceCaps.DESKTOPHORZRES)

@@ -12342,24 +12342,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DeliveryPalletCheckIn', NULL, '@Undo=' || coalesce($1::text, 'NULL') || ', ' || '@DeliveryPalletStockLocationID=' || coalesce($2::text, 'NULL'));
 END $$;
 
--- Silos/StockLocation_DeliveryPalletLabel
-CREATE TYPE dbo."usp_getstocklocation_deliverypalletlabel_row" AS ("locationname" text, "originatorclientname" text, "salesorderno" integer, "salesordernotext" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationnotext" text, "stocklocationtypename" text, "consignmentclientname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlabel"("stocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlabel_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."originatorclientname",
-           t."salesorderno",
-           t."salesordernotext",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."stocklocationnotext",
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid")
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_DeliveryPalletList
 CREATE TYPE dbo."usp_getstocklocation_deliverypalletlist_row" AS ("parentstocklocationname" text, "salesorderid" integer, "salesorderlinecount" integer, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "isactive" boolean, "isnotactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "stocklocationstatusid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlist"("salesorderid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, "stocklocationstatusid" integer DEFAULT NULL)
@@ -12490,25 +12472,6 @@ RETURNS SETOF dbo."usp_getstocklocation_dispatchpalletiscompleteorclosedlist_row
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_DispatchPalletLabel
-CREATE TYPE dbo."usp_getstocklocation_dispatchpalletlabel_row" AS ("addeddatetime" timestamp, "compositeconsignmentclientname" text, "dispatchorderno" integer, "dispatchordernotext" text, "dispatchtoclientname" text, "dispatchtoshortaddress" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationtypename" text, "ownerclientname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_dispatchpalletlabel"("stocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_dispatchpalletlabel_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addeddatetime",
-           t."compositeconsignmentclientname",
-           t."dispatchorderno",
-           t."dispatchordernotext",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
-           t."dispatchtoshortaddress",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid")
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_DispatchPalletList
 CREATE TYPE dbo."usp_getstocklocation_dispatchpalletlist_row" AS ("addedtext" text, "dispatchpalletstocklocationid" integer, "dispatchpalletstocklocationname" text, "layercount" integer, "locationid" integer, "locationname" text, "stocklocationstatusname" text, "stocklocationstocklocationname" text, "trafficlightid" integer, "dispatchorderid" integer, "dispatchloadid" integer, "isactive" boolean, "dispatchloadnotext" text, "dispatchtoshortaddress" text, "dispatchtoclientid" integer, "dispatchtoclientname" text, "consignmentclientname" text, "dispatchorderno" integer, "stocklocationstocklocationid" integer, "filterstocklocationstatusid" integer, "dispatchorderstatusname" text, "salesorderline_isinstockcount" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_dispatchpalletlist"("dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "dispatchloadid" integer DEFAULT NULL, "dispatchtoclientid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "filterstocklocationstatusid" integer DEFAULT NULL)
@@ -12599,19 +12562,6 @@ BEGIN
     INSERT INTO dbo."stocklocation" DEFAULT VALUES;
 END $$;
 
--- Silos/StockLocation_HandlingUnitLabel
-CREATE TYPE dbo."usp_getstocklocation_handlingunitlabel_row" AS ("compositeclientname" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationtypename" text);
-CREATE FUNCTION dbo."usp_getstocklocation_handlingunitlabel"("stocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_handlingunitlabel_row" LANGUAGE sql STABLE AS $$
-    SELECT t."compositeclientname",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid")
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_HandlingUnitList
 CREATE TYPE dbo."usp_getstocklocation_handlingunitlist_row" AS ("addedtext" text, "isactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "parentstocklocationname" text, "stocklocationid" integer, "stocklocationname" text, "consignmentclientid" integer, "consignmentclientname" text, "isinternal" boolean, "stockcagecount" integer, "assetcount" integer, "islastadded" boolean);
 CREATE FUNCTION dbo."usp_getstocklocation_handlingunitlist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "islastadded" boolean DEFAULT NULL)
@@ -12687,30 +12637,6 @@ RETURNS SETOF dbo."usp_getstocklocation_itemreportlist_row" LANGUAGE sql STABLE 
            (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid")
     FROM dbo."stocklocation" t
     WHERE ($3 IS NULL OR t."locationid" = $3)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_Label
-CREATE TYPE dbo."usp_getstocklocation_label_row" AS ("stocklocationid" integer, "stocklocationname" text, "stocklocationtypename" text, "originatorclientname" text, "compositeconsignmentclientname" text, "locationname" text, "stocklocationnotext" text, "salesorderno" integer, "salesordernotext" text, "addeddatetime" timestamp, "dispatchorderno" integer, "dispatchordernotext" text, "dispatchtoclientname" text, "dispatchtoshortaddress" text, "ownerclientname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_label"("stocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_label_row" LANGUAGE sql STABLE AS $$
-    SELECT t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid"),
-           t."originatorclientname",
-           t."compositeconsignmentclientname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."stocklocationnotext",
-           t."salesorderno",
-           t."salesordernotext",
-           t."addeddatetime",
-           t."dispatchorderno",
-           t."dispatchordernotext",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
-           t."dispatchtoshortaddress",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid")
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
     ORDER BY t."stocklocationid"
 $$;
 
@@ -12873,19 +12799,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagecount_row" LANGUAGE sql STABLE 
       AND (NOT coalesce($11, false) OR t."isstockcagerepatriation")
       AND ($12 IS NULL OR t."stockcageownerclientid" = $12)
       AND ($13 IS NULL OR t."stockcagereturnreasonid" = $13)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_StockCageLabel
-CREATE TYPE dbo."usp_getstocklocation_stockcagelabel_row" AS ("compositeclientname" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationtypename" text);
-CREATE FUNCTION dbo."usp_getstocklocation_stockcagelabel"("stocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_stockcagelabel_row" LANGUAGE sql STABLE AS $$
-    SELECT t."compositeclientname",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid")
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
     ORDER BY t."stocklocationid"
 $$;
 

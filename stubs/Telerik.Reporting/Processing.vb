@@ -72,6 +72,9 @@ Namespace Telerik.Reporting.Processing
             Using doc As New PrintDocument
                 If printerSettings IsNot Nothing Then doc.PrinterSettings = printerSettings
                 doc.DocumentName = If(report.DocumentName, "Report")
+                ' The report's own paper (a label's, or one as long as a continuous-paper report).
+                doc.DefaultPageSettings.PaperSize = New PaperSize("Report", CInt(pages(0).Width * 100 / 72), CInt(pages(0).Height * 100 / 72))
+                doc.DefaultPageSettings.Margins = New Margins(0, 0, 0, 0)
                 AddHandler doc.PrintPage, Sub(sender, e)
                                               e.Graphics.PageUnit = System.Drawing.GraphicsUnit.Point
                                               GdiOutput.Draw(e.Graphics, pages(index), 1.0F)
