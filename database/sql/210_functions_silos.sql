@@ -1156,38 +1156,9 @@ BEGIN
     DELETE FROM dbo."assetprecheckin" t WHERE t."assetprecheckinid" = $1;
 END $$;
 
--- Silos/AssetPreCheckIn_List
-CREATE TYPE dbo."usp_getassetprecheckin_list_row" AS ("assetprecheckinid" integer, "returnreasonname" text, "trackingcode" text, "clientid" integer, "assetprecheckinitemcount" integer, "consignmentclientid" integer, "consignmentclientname" text);
-CREATE FUNCTION dbo."usp_getassetprecheckin_list"()
-RETURNS SETOF dbo."usp_getassetprecheckin_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetprecheckinid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."trackingcode",
-           t."clientid",
-           (SELECT count(*)::int FROM dbo."assetprecheckinitem" x WHERE x."assetprecheckinid" = t."assetprecheckinid"),
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid")
-    FROM dbo."assetprecheckin" t
-    ORDER BY t."assetprecheckinid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetPreCheckInItem
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/AssetPreCheckInItem
-CREATE TYPE dbo."usp_getassetprecheckinitem_row" AS ("assetprecheckinid" integer, "assetprecheckinitemid" integer, "assetserialno" text, "trackingcode" text, "workreqatcheckinynanswerid" integer, "consignmentclientid" integer);
-CREATE FUNCTION dbo."usp_getassetprecheckinitem"()
-RETURNS SETOF dbo."usp_getassetprecheckinitem_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetprecheckinid",
-           t."assetprecheckinitemid",
-           t."assetserialno",
-           t."trackingcode",
-           t."workreqatcheckinynanswerid",
-           t."consignmentclientid"
-    FROM dbo."assetprecheckinitem" t
-    ORDER BY t."assetprecheckinitemid"
-$$;
 
 -- Silos/AssetPreCheckInItem
 CREATE FUNCTION dbo."usp_saveassetprecheckinitem"("assetprecheckinid" integer DEFAULT NULL, INOUT "assetprecheckinitemid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "workreqatcheckinynanswerid" integer DEFAULT NULL)
@@ -1343,21 +1314,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- AssetServiceFile
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/AssetServiceFile
-CREATE TYPE dbo."usp_getassetservicefile_row" AS ("assetservicefileid" integer, "assetserviceitemid" integer, "lastupdatedtext" text, "filerefid" integer, "clientid" integer, "filesizemb" numeric, "filereffullname" text);
-CREATE FUNCTION dbo."usp_getassetservicefile"()
-RETURNS SETOF dbo."usp_getassetservicefile_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetservicefileid",
-           t."assetserviceitemid",
-           t."lastupdatedtext",
-           t."filerefid",
-           t."clientid",
-           t."filesizemb",
-           t."filereffullname"
-    FROM dbo."assetservicefile" t
-    ORDER BY t."assetservicefileid"
-$$;
 
 -- Silos/AssetServiceFile
 CREATE FUNCTION dbo."usp_saveassetservicefile"()
@@ -1536,27 +1492,6 @@ RETURNS SETOF dbo."usp_getassetstatus_row" LANGUAGE sql STABLE AS $$
            t."isallcriticalfailwithwarranty",
            t."ischeckedinservicecontractreq",
            t."isallrepatasset"
-    FROM dbo."assetstatus" t
-    WHERE ($1 IS NULL OR t."assetstatusid" = $1)
-    ORDER BY t."assetstatusid"
-$$;
-
--- Silos/AssetStatus_CurrentList
-CREATE TYPE dbo."usp_getassetstatus_currentlist_row" AS ("assetmodelid" integer, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "hastotalcount" boolean, "isnotpendingdelivery" boolean, "manufacturerid" integer, "ownerclientid" integer, "servicetypeid" integer, "totalcount" integer);
-CREATE FUNCTION dbo."usp_getassetstatus_currentlist"("assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "isnotpendingdelivery" boolean DEFAULT NULL, "servicetypeid" integer DEFAULT NULL, "consignmentarrivalfromdate" date DEFAULT NULL, "consignmentarrivaltodate" date DEFAULT NULL, "processingcompletefromdate" date DEFAULT NULL, "processingcompletetodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetstatus_currentlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."assetstatusid",
-           t."assetstatusname",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."consignmentclientid",
-           t."hastotalcount",
-           t."isnotpendingdelivery",
-           t."manufacturerid",
-           t."ownerclientid",
-           t."servicetypeid",
-           t."totalcount"
     FROM dbo."assetstatus" t
     WHERE ($1 IS NULL OR t."assetstatusid" = $1)
     ORDER BY t."assetstatusid"
@@ -1870,13 +1805,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- CalcStockLocation
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/CalcStockLocation_StockAnalysis
-CREATE FUNCTION dbo."usp_getcalcstocklocation_stockanalysis"("consignmentclientid" integer DEFAULT NULL, "hasmixedstatus" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isalldestructionapproved" boolean DEFAULT NULL, "isalldispatchapproved" boolean DEFAULT NULL, "hasasset" boolean DEFAULT NULL)
-RETURNS SETOF dbo."calcstocklocation" LANGUAGE sql STABLE AS $$
-    SELECT t.* FROM dbo."calcstocklocation" t
-    ORDER BY t."calcstocklocationid"
-$$;
 
 -- Silos/CalcStockLocation_StockAnalysisRefresh
 CREATE FUNCTION dbo."usp_processcalcstocklocation_stockanalysisrefresh"()
@@ -3246,37 +3174,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_kgdestroyed_row" LANGUAGE sql STABLE
     ORDER BY t."clientinvoicelineid"
 $$;
 
--- Silos/ClientInvoiceLine_MonthlyFee
-CREATE TYPE dbo."usp_getclientinvoiceline_monthlyfee_row" AS ("clientinvoiceid" integer, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "clientprice" numeric);
-CREATE FUNCTION dbo."usp_getclientinvoiceline_monthlyfee"()
-RETURNS SETOF dbo."usp_getclientinvoiceline_monthlyfee_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoiceid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."linepriceexcvat",
-           t."processeddate",
-           t."clientprice"
-    FROM dbo."clientinvoiceline" t
-    ORDER BY t."clientinvoicelineid"
-$$;
-
--- Silos/ClientInvoiceLine_PalletStorage
-CREATE TYPE dbo."usp_getclientinvoiceline_palletstorage_row" AS ("clientinvoiceid" integer, "compositestartdate" date, "fromdate" date, "invoicelinetypename" text, "itemqty" integer, "laststocklocationname" text, "linepriceexcvat" numeric, "todate" date, "clientprice" numeric);
-CREATE FUNCTION dbo."usp_getclientinvoiceline_palletstorage"()
-RETURNS SETOF dbo."usp_getclientinvoiceline_palletstorage_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoiceid",
-           t."compositestartdate",
-           t."fromdate",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."laststocklocationname",
-           t."linepriceexcvat",
-           t."todate",
-           t."clientprice"
-    FROM dbo."clientinvoiceline" t
-    ORDER BY t."clientinvoicelineid"
-$$;
-
 -- Silos/ClientInvoiceLine_Refresh
 CREATE FUNCTION dbo."usp_processclientinvoiceline_refresh"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -3480,19 +3377,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceQueryFile
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientInvoiceQueryFile
-CREATE TYPE dbo."usp_getclientinvoicequeryfile_row" AS ("clientinvoicequeryfileid" integer, "clientinvoicequeryid" integer, "filerefid" integer, "lastupdatedtext" text, "filereffullname" text);
-CREATE FUNCTION dbo."usp_getclientinvoicequeryfile"()
-RETURNS SETOF dbo."usp_getclientinvoicequeryfile_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoicequeryfileid",
-           t."clientinvoicequeryid",
-           t."filerefid",
-           t."lastupdatedtext",
-           t."filereffullname"
-    FROM dbo."clientinvoicequeryfile" t
-    ORDER BY t."clientinvoicequeryfileid"
-$$;
 
 -- Silos/ClientInvoiceQueryFile
 CREATE FUNCTION dbo."usp_saveclientinvoicequeryfile"(INOUT "clientinvoicequeryfileid" integer DEFAULT NULL, "clientinvoicequeryid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL)
@@ -4031,14 +3915,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_AssetEventFromDateTime', NULL, NULL);
-END $$;
-
--- Silos/Config_AssetEventToDateTime
-CREATE FUNCTION dbo."usp_system_processconfig_asseteventtodatetime"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_AssetEventToDateTime', NULL, NULL);
 END $$;
 
 -- Silos/Config_AzureLevelElevatedDateTime
@@ -5939,20 +5815,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessErrorLog_Retry', NULL, NULL);
 END $$;
 
--- Silos/ErrorLog_SQLTimeoutAlertText
-CREATE TYPE dbo."usp_system_geterrorlog_sqltimeoutalerttext_row" AS ("alertemailaddress" text, "fromdatetime" timestamp, "isalert" boolean, "timeoutalerttext" text, "todatetime" timestamp, "iselevate" boolean);
-CREATE FUNCTION dbo."usp_system_geterrorlog_sqltimeoutalerttext"()
-RETURNS SETOF dbo."usp_system_geterrorlog_sqltimeoutalerttext_row" LANGUAGE sql STABLE AS $$
-    SELECT t."alertemailaddress",
-           t."fromdatetime",
-           t."isalert",
-           t."timeoutalerttext",
-           t."todatetime",
-           t."iselevate"
-    FROM dbo."errorlog" t
-    ORDER BY t."errorlogid"
-$$;
-
 -- Silos/ErrorLog_SQLTimeoutList
 CREATE TYPE dbo."usp_system_geterrorlog_sqltimeoutlist_row" AS ("eventname" text, "fromdatetime" timestamp, "querytimeout" integer, "timeoutcount" integer, "todatetime" timestamp);
 CREATE FUNCTION dbo."usp_system_geterrorlog_sqltimeoutlist"()
@@ -6042,24 +5904,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/FailureCategory
-CREATE TYPE dbo."usp_getfailurecategory_row" AS ("failurecategorydesc" text, "failurecategoryid" integer, "failurecategoryname" text, "failurecode" text, "isactive" boolean, "serviceitemtypeid" integer, "iscleaningcheck" boolean, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean);
-CREATE FUNCTION dbo."usp_getfailurecategory"()
-RETURNS SETOF dbo."usp_getfailurecategory_row" LANGUAGE sql STABLE AS $$
-    SELECT t."failurecategorydesc",
-           t."failurecategoryid",
-           t."failurecategoryname",
-           t."failurecode",
-           t."isactive",
-           t."serviceitemtypeid",
-           t."iscleaningcheck",
-           t."isinvoiceasmajorrepair",
-           t."isinvoiceaspaintrepairboss",
-           t."isinvoiceaspaintrepaircannister"
-    FROM dbo."failurecategory" t
-    ORDER BY t."failurecategoryid"
-$$;
-
--- Silos/FailureCategory
 CREATE FUNCTION dbo."usp_savefailurecategory"("failurecategorydesc" text DEFAULT NULL, INOUT "failurecategoryid" integer DEFAULT NULL, "failurecategoryname" text DEFAULT NULL, "failurecode" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "serviceitemtypeid" integer DEFAULT NULL, "isinvoiceasmajorrepair" boolean DEFAULT NULL, "isinvoiceaspaintrepairboss" boolean DEFAULT NULL, "isinvoiceaspaintrepaircannister" boolean DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -6078,19 +5922,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     DELETE FROM dbo."failurecategory" t WHERE t."failurecategoryid" = $1;
 END $$;
-
--- Silos/FailureCategory_ByServiceItem
-CREATE TYPE dbo."usp_getfailurecategory_byserviceitem_row" AS ("compositefailurecode" text, "serviceitemid" integer, "salesorderlineid" integer, "iscritical" boolean, "ispass" boolean);
-CREATE FUNCTION dbo."usp_getfailurecategory_byserviceitem"()
-RETURNS SETOF dbo."usp_getfailurecategory_byserviceitem_row" LANGUAGE sql STABLE AS $$
-    SELECT t."compositefailurecode",
-           t."serviceitemid",
-           t."salesorderlineid",
-           t."iscritical",
-           t."ispass"
-    FROM dbo."failurecategory" t
-    ORDER BY t."failurecategoryid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- FailureType
@@ -6613,29 +6444,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     DELETE FROM dbo."manufacturer" t WHERE t."manufacturerid" = $1;
 END $$;
-
--- Silos/Manufacturer_ByAssetModel
-CREATE TYPE dbo."usp_getmanufacturer_byassetmodel_row" AS ("assetmodelid" integer, "manufacturerid" integer, "manufacturername" text);
-CREATE FUNCTION dbo."usp_getmanufacturer_byassetmodel"()
-RETURNS SETOF dbo."usp_getmanufacturer_byassetmodel_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."manufacturerid",
-           t."manufacturername"
-    FROM dbo."manufacturer" t
-    ORDER BY t."manufacturerid"
-$$;
-
--- Silos/Manufacturer_ByModelGroupOrAssetModel
-CREATE TYPE dbo."usp_getmanufacturer_bymodelgrouporassetmodel_row" AS ("assetmodelid" integer, "manufacturerid" integer, "manufacturername" text, "modelgroupid" integer);
-CREATE FUNCTION dbo."usp_getmanufacturer_bymodelgrouporassetmodel"()
-RETURNS SETOF dbo."usp_getmanufacturer_bymodelgrouporassetmodel_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."manufacturerid",
-           t."manufacturername",
-           t."modelgroupid"
-    FROM dbo."manufacturer" t
-    ORDER BY t."manufacturerid"
-$$;
 
 -- Silos/Manufacturer_InclUnknown
 CREATE TYPE dbo."usp_getmanufacturer_inclunknown_row" AS ("manufacturerid" integer, "manufacturername" text);
@@ -7549,20 +7357,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessRepatAssetAction_Commit', "usp_processrepatassetaction_commit"."repatassetactionid", '@RepatAssetActionID=' || coalesce($1::text, 'NULL'));
 END $$;
-
--- Silos/RepatAssetAction_InvalidImport
-CREATE TYPE dbo."usp_getrepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "rowno" integer, "shorterrormessage" text, "repatassetactionid" integer, "repatassetactionimportid" integer);
-CREATE FUNCTION dbo."usp_getrepatassetaction_invalidimport"()
-RETURNS SETOF dbo."usp_getrepatassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage",
-           t."repatassetactionid",
-           t."repatassetactionimportid"
-    FROM dbo."repatassetaction" t
-    ORDER BY t."repatassetactionid"
-$$;
 
 -- Silos/RepatAssetAction_ValidImport
 CREATE TYPE dbo."usp_getrepatassetaction_validimport_row" AS ("assetserialno" text, "rowno" integer, "repatassetactionid" integer, "repatassetactionimportid" integer, "suggestedownerclientid" integer, "suggestedownerclientname" text);
@@ -8600,36 +8394,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_audittrail_row" LANGUAGE sql STABLE AS 
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_ByAssetID
-CREATE TYPE dbo."usp_getsalesorderline_byassetid_row" AS ("assetid" integer, "assetmatchtypename" text, "assetstatusname" text, "consignmentclientname" text, "salesorderid" integer, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text, "compositedeliverydate" date, "dispatchorderid" integer, "hasdispatchorderid" integer, "dispatchordernotext" text, "noofcaps" integer, "salesordertypename" text, "salesorderno" integer, "isinstock" boolean, "hastransferfromsalesorderid" integer, "islast" boolean, "assetinstanceid" integer, "returnreasonname" text, "trackingcode" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_byassetid"()
-RETURNS SETOF dbo."usp_getsalesorderline_byassetid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."salesorderid",
-           t."salesorderlineid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."trafficlightid",
-           t."weighbridgeticketname",
-           t."compositedeliverydate",
-           t."dispatchorderid",
-           t."hasdispatchorderid",
-           t."dispatchordernotext",
-           t."noofcaps",
-           t."salesordertypename",
-           t."salesorderno",
-           t."isinstock",
-           t."hastransferfromsalesorderid",
-           t."islast",
-           t."assetinstanceid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."trackingcode"
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_ByDispatchLoadID
 CREATE TYPE dbo."usp_getsalesorderline_bydispatchloadid_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientname" text, "dispatchorderid" integer, "locationname" text, "modelgroupname" text, "ownerclientname" text, "salesorderlineid" integer, "trafficlightid" integer, "dispatchloadid" integer, "dispatchtoclientname" text, "dispatchtoclientid" integer, "stocklocationstocklocationname" text, "criticalfailurecategoryname" text, "dispatchlayerstocklocationfullname" text, "assetstatusname" text, "dispatchapprovedstatusname" text, "dispatchorderno" integer, "returnreasonname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_bydispatchloadid"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchloadid" integer DEFAULT NULL, "dispatchtoclientid" integer DEFAULT NULL)
@@ -9083,58 +8847,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_destructionlist_row" LANGUAGE sql STABL
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR t."destroyeddate" = $1)
       AND ($2 IS NULL OR upper(t."stocklocationname") = upper($2))
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_DispatchApprovalList
-CREATE TYPE dbo."usp_getsalesorderline_dispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "isselected" boolean, "ownerclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "weighbridgeticketname" text, "assetmodelname" text, "manufacturername" text, "manufacturerid" integer, "locationid" integer, "isallcriticalfail" boolean, "badgeclientname" text, "labelclientname" text, "filterassetmatchtypeid" integer, "assetmatchtypename" text, "isinstorage" boolean, "isnotinstorage" boolean, "failurecategoryid" integer, "failurecategoryname" text, "filterassetstatusid" integer, "locationname" text, "dispatchorderid" integer, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "isrepatriation" boolean, "consignmentclientname" text, "stocklocationfullname" text, "stocklocationname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "modelgroupname" text, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer, "servicecontractname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_dispatchapprovallist"()
-RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."consignmentclientid",
-           t."isselected",
-           t."ownerclientid",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."trafficlightid",
-           t."weighbridgeticketname",
-           t."assetmodelname",
-           t."manufacturername",
-           t."manufacturerid",
-           t."locationid",
-           t."isallcriticalfail",
-           t."badgeclientname",
-           t."labelclientname",
-           t."filterassetmatchtypeid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."isinstorage",
-           t."isnotinstorage",
-           t."failurecategoryid",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."failurecategoryid"),
-           t."filterassetstatusid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."dispatchorderid",
-           t."handlingunitstocklocationname",
-           t."repatassetdecisionid",
-           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."repatassetdecisionid"),
-           t."isrepatriation",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."stocklocationfullname",
-           t."stocklocationname",
-           t."returnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."modelgroupid",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           t."workflowtypeid",
-           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
-           t."servicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
-    FROM dbo."salesorderline" t
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -10549,60 +10261,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatsummarylist_row" LANGUAGE sql STAB
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_Repatriated_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_repatriated_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatriated_reportlist"()
-RETURNS SETOF dbo."usp_getsalesorderline_repatriated_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_RepatriationTransferList
-CREATE TYPE dbo."usp_getsalesorderline_repatriationtransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientid" integer, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "consignmentclientid" integer, "handlingunitstocklocationname" text, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatriationtransferlist"()
-RETURNS SETOF dbo."usp_getsalesorderline_repatriationtransferlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."badgeclientname",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."currentsalesorderid",
-           t."currentservicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."currentservicecontractid"),
-           t."filterassetstatusid",
-           t."isnotpendingtransfer",
-           t."ispendingtransfer",
-           t."isselected",
-           t."labelclientname",
-           t."locationid",
-           t."manufacturerid",
-           t."manufacturername",
-           t."ownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."pendingtransfersalesorderid",
-           t."pendingtransfersalesorderno",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."salesorderno",
-           t."stockcagestocklocationname",
-           t."trafficlightid",
-           t."consignmentclientid",
-           t."handlingunitstocklocationname",
-           t."criticalfailurecategoryid",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."stocklayerstocklocationfullname"
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_reportlist_row" AS ("consignmentclientid" integer, "salesorderid" integer, "assetreportstatusname" text, "salesorderno" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "checkedindate" date, "assettypename" text, "destroyeddate" date, "dispatcheddate" date, "dispatchordernotext" text, "isinstorage" boolean, "servicecontractname" text, "assetmodelid" integer, "assettypeid" integer, "assetmatchtypename" text, "isfunctionaltestcriticalfail" boolean, "isfunctionaltestfail" boolean, "isfunctionaltestpass" boolean, "isfunctionaltestpassafterrepair" boolean, "isloadtestcriticalfail" boolean, "isloadtestfail" boolean, "isloadtestpass" boolean, "isloadtestpassafterrepair" boolean, "ispackingcriticalfail" boolean, "ispackingfail" boolean, "ispackingpass" boolean, "ispackingpassafterrepair" boolean, "isvisualtestcriticalfail" boolean, "isvisualtestfail" boolean, "isvisualtestpass" boolean, "isvisualtestpassafterrepair" boolean, "noofcaps" integer, "servicecontractid" integer, "compositeprocessingcompletedate" date, "actualdeliverydate" date, "transferfromoriginatorclientname" text, "transferfromsalesorderno" text, "transfertosalesorderno" text, "dispatchtoclientname" text, "dispatchtoclientshortaddress" text, "lastprocesseddate" date, "manufacturername" text, "servicetypename" text, "assetreportoutcomename" text, "originatorclientname" text, "servicetypeid" integer, "hasprocessingcomplete" boolean, "criticalfailserviceitemnotes" text, "hasfunctionaltestcomplete" boolean, "hasloadtestcomplete" boolean, "haspackingcomplete" boolean, "hasvisualtestcomplete" boolean, "hascleaningcheckcomplete" boolean, "iscleaningcheckcriticalfail" boolean, "iscleaningcheckfail" boolean, "iscleaningcheckpass" boolean, "iscleaningcheckpassafterrepair" boolean, "hascheckinphoto" boolean, "criticalfailurecategoryname" text, "isallinstockandnotinstorage" boolean, "dispatchlayerstocklocationname" text, "dispatchpalletstocklocationname" text, "instockhandlingunitstocklocationname" text, "instocklocationname" text, "instockstockcagestocklocationname" text, "instockstocklayerstocklocationname" text, "instockstocklocationstocklocationname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_reportlist"("consignmentclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "actualdeliverydatefrom" date DEFAULT NULL, "actualdeliverydateto" date DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "servicetypeid" integer DEFAULT NULL)
@@ -11989,13 +11647,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ServiceItem
-CREATE FUNCTION dbo."usp_getserviceitem"()
-RETURNS SETOF dbo."serviceitem" LANGUAGE sql STABLE AS $$
-    SELECT t.* FROM dbo."serviceitem" t
-    ORDER BY t."serviceitemid"
-$$;
-
--- Silos/ServiceItem
 CREATE FUNCTION dbo."usp_saveserviceitem"("servicecontractid" integer DEFAULT NULL, INOUT "serviceitemid" integer DEFAULT NULL, "serviceitemname" text DEFAULT NULL, "serviceitemtypeid" integer DEFAULT NULL, "hassoftwarecode" boolean DEFAULT NULL, "isautodestructionapprovedoncriticalfail" boolean DEFAULT NULL, "istestresultdiff" boolean DEFAULT NULL, "maxtestresultdiff" numeric DEFAULT NULL, "mintestresultdiff" numeric DEFAULT NULL, "isactive" boolean DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -12374,38 +12025,6 @@ BEGIN
     UPDATE dbo."stocklocation" AS t SET "parentstocklocationname" = coalesce($1, t."parentstocklocationname") WHERE t."stocklocationid" = $2;
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_DeliveryPalletParentStockLocationID', "usp_processstocklocation_deliverypalletparentstocklocationid"."stocklocationid", '@ParentStockLocationName=' || coalesce($1::text, 'NULL') || ', ' || '@StockLocationID=' || coalesce($2::text, 'NULL'));
 END $$;
-
--- Silos/StockLocation_DispatchLayerList
-CREATE TYPE dbo."usp_getstocklocation_dispatchlayerlist_row" AS ("assetcount" integer, "dispatchlayercompletedtext" text, "dispatchpalletstocklocationid" integer, "isactive" boolean, "isdispatchlayercomplete" boolean, "isnotdispatchlayercomplete" boolean, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "stocklocationno" integer, "assettypename" text);
-CREATE FUNCTION dbo."usp_getstocklocation_dispatchlayerlist"()
-RETURNS SETOF dbo."usp_getstocklocation_dispatchlayerlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetcount",
-           t."dispatchlayercompletedtext",
-           t."dispatchpalletstocklocationid",
-           t."isactive",
-           t."isdispatchlayercomplete",
-           t."isnotdispatchlayercomplete",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
-           t."trafficlightid",
-           t."stocklocationno",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid")
-    FROM dbo."stocklocation" t
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_DispatchLayerSimpleList
-CREATE TYPE dbo."usp_getstocklocation_dispatchlayersimplelist_row" AS ("dispatchpalletstocklocationid" integer, "isactive" boolean, "stocklocationid" integer, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_dispatchlayersimplelist"()
-RETURNS SETOF dbo."usp_getstocklocation_dispatchlayersimplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchpalletstocklocationid",
-           t."isactive",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
-    FROM dbo."stocklocation" t
-    ORDER BY t."stocklocationid"
-$$;
 
 -- Silos/StockLocation_DispatchPallet
 CREATE TYPE dbo."usp_getstocklocation_dispatchpallet_row" AS ("dispatchpalletmovementcount" integer, "dispatchpalletstocklocationid" integer, "isactive" boolean, "isclosed" boolean, "iscomplete" boolean, "isempty" boolean, "isnotclosed" boolean, "layercount" integer, "locationid" integer, "locationname" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "stocklocationstocklocationname" text, "trafficlightid" integer, "dispatchorderid" integer, "parentstocklocationname" text, "dispatchloadid" integer, "subtitletext" text, "addedtext" text, "closedtext" text, "completedtext" text, "isonload" boolean, "totalmovementcount" integer, "salesorderline_isinstockcount" integer);
@@ -13711,40 +13330,6 @@ BEGIN
     DELETE FROM dbo."stocktakeitem" t WHERE t."stocktakeitemid" = $1;
 END $$;
 
--- Silos/StocktakeItem_FullList
-CREATE TYPE dbo."usp_getstocktakeitem_fulllist_row" AS ("addeddatetime" timestamp, "compositestocktakeitemid" integer, "dispatchpalletstocklocationid" integer, "handlingunitstocklocationid" integer, "iscurrentuser" boolean, "isrecent" boolean, "stockcagestocklocationid" integer, "stocklocationname" text, "stocktakeitemid" integer, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "addedbyuserinitials" text, "parenthandlingunitstocklocationname" text, "stocklocationtypename" text, "expectedstocklocationstocklocationfullname" text, "ishandlingunit" boolean, "isnotdeliverypallet" boolean, "isstockcage" boolean, "isdispatchpallet" boolean, "canbedeleted" boolean, "stocktakeitemstatusid" integer, "stocktakeid" integer, "stocklocationstocklocationname" text, "isallnotpending" boolean, "isallpending" boolean);
-CREATE FUNCTION dbo."usp_getstocktakeitem_fulllist"()
-RETURNS SETOF dbo."usp_getstocktakeitem_fulllist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addeddatetime",
-           t."compositestocktakeitemid",
-           t."dispatchpalletstocklocationid",
-           t."handlingunitstocklocationid",
-           t."iscurrentuser",
-           t."isrecent",
-           t."stockcagestocklocationid",
-           t."stocklocationname",
-           t."stocktakeitemid",
-           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
-           t."stocktakestocklocationid",
-           t."trafficlightid",
-           t."addedbyuserinitials",
-           t."parenthandlingunitstocklocationname",
-           t."stocklocationtypename",
-           t."expectedstocklocationstocklocationfullname",
-           t."ishandlingunit",
-           t."isnotdeliverypallet",
-           t."isstockcage",
-           t."isdispatchpallet",
-           t."canbedeleted",
-           t."stocktakeitemstatusid",
-           t."stocktakeid",
-           t."stocklocationstocklocationname",
-           t."isallnotpending",
-           t."isallpending"
-    FROM dbo."stocktakeitem" t
-    ORDER BY t."stocktakeitemid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- StocktakeItemStatus
 -- ----------------------------------------------------------------------------------------------------
@@ -14398,18 +13983,6 @@ CREATE FUNCTION dbo."usp_getynanswer_passfail"()
 RETURNS SETOF dbo."usp_getynanswer_passfail_row" LANGUAGE sql STABLE AS $$
     SELECT t."ynanswerid",
            t."ynanswername"
-    FROM dbo."ynanswer" t
-    ORDER BY t."ynanswerid"
-$$;
-
--- Silos/YNAnswer_YesNo
-CREATE TYPE dbo."usp_getynanswer_yesno_row" AS ("ynanswerid" integer, "ynanswername" text, "isno" boolean, "isyes" boolean);
-CREATE FUNCTION dbo."usp_getynanswer_yesno"()
-RETURNS SETOF dbo."usp_getynanswer_yesno_row" LANGUAGE sql STABLE AS $$
-    SELECT t."ynanswerid",
-           t."ynanswername",
-           t."isno",
-           t."isyes"
     FROM dbo."ynanswer" t
     ORDER BY t."ynanswerid"
 $$;

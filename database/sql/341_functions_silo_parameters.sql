@@ -1,0 +1,398 @@
+-- Procedures the reports and screens read with the parameters their Silo sends (CacheItem.SQLParameters),
+-- which the generated forms did not take: each takes them all and filters on those that name a column of
+-- its rows (an id, a name); flags the Silo sends for its own cache (Is..., Filter...) are taken as they
+-- are. 210_functions_silos.sql leaves these procedures to this file.
+
+-- Silos/AssetPreCheckInItem
+CREATE TYPE dbo."usp_getassetprecheckinitem_row" AS ("assetprecheckinid" integer, "assetprecheckinitemid" integer, "assetserialno" text, "trackingcode" text, "workreqatcheckinynanswerid" integer, "consignmentclientid" integer);
+CREATE FUNCTION dbo."usp_getassetprecheckinitem"("assetprecheckinitemid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetprecheckinitem_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetprecheckinid",
+           t."assetprecheckinitemid",
+           t."assetserialno",
+           t."trackingcode",
+           t."workreqatcheckinynanswerid",
+           t."consignmentclientid"
+    FROM dbo."assetprecheckinitem" t
+    WHERE ($1 IS NULL OR t."assetprecheckinitemid" = $1)
+    ORDER BY t."assetprecheckinitemid"
+$$;
+
+-- Silos/AssetPreCheckIn_List
+CREATE TYPE dbo."usp_getassetprecheckin_list_row" AS ("assetprecheckinid" integer, "returnreasonname" text, "trackingcode" text, "clientid" integer, "assetprecheckinitemcount" integer, "consignmentclientid" integer, "consignmentclientname" text);
+CREATE FUNCTION dbo."usp_getassetprecheckin_list"("consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetprecheckin_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetprecheckinid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."trackingcode",
+           t."clientid",
+           (SELECT count(*)::int FROM dbo."assetprecheckinitem" x WHERE x."assetprecheckinid" = t."assetprecheckinid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid")
+    FROM dbo."assetprecheckin" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
+    ORDER BY t."assetprecheckinid"
+$$;
+
+-- Silos/AssetServiceFile
+CREATE TYPE dbo."usp_getassetservicefile_row" AS ("assetservicefileid" integer, "assetserviceitemid" integer, "lastupdatedtext" text, "filerefid" integer, "clientid" integer, "filesizemb" numeric, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getassetservicefile"("assetserviceitemid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetservicefile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetservicefileid",
+           t."assetserviceitemid",
+           t."lastupdatedtext",
+           t."filerefid",
+           t."clientid",
+           t."filesizemb",
+           t."filereffullname"
+    FROM dbo."assetservicefile" t
+    WHERE ($1 IS NULL OR t."assetserviceitemid" = $1)
+    ORDER BY t."assetservicefileid"
+$$;
+
+-- Silos/ClientInvoiceLine_MonthlyFee
+CREATE TYPE dbo."usp_getclientinvoiceline_monthlyfee_row" AS ("clientinvoiceid" integer, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "clientprice" numeric);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_monthlyfee"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_monthlyfee_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceid",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."linepriceexcvat",
+           t."processeddate",
+           t."clientprice"
+    FROM dbo."clientinvoiceline" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceLine_PalletStorage
+CREATE TYPE dbo."usp_getclientinvoiceline_palletstorage_row" AS ("clientinvoiceid" integer, "compositestartdate" date, "fromdate" date, "invoicelinetypename" text, "itemqty" integer, "laststocklocationname" text, "linepriceexcvat" numeric, "todate" date, "clientprice" numeric);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_palletstorage"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_palletstorage_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceid",
+           t."compositestartdate",
+           t."fromdate",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           t."laststocklocationname",
+           t."linepriceexcvat",
+           t."todate",
+           t."clientprice"
+    FROM dbo."clientinvoiceline" t
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
+-- Silos/ClientInvoiceQueryFile
+CREATE TYPE dbo."usp_getclientinvoicequeryfile_row" AS ("clientinvoicequeryfileid" integer, "clientinvoicequeryid" integer, "filerefid" integer, "lastupdatedtext" text, "filereffullname" text);
+CREATE FUNCTION dbo."usp_getclientinvoicequeryfile"("clientinvoicequeryid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicequeryfile_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoicequeryfileid",
+           t."clientinvoicequeryid",
+           t."filerefid",
+           t."lastupdatedtext",
+           t."filereffullname"
+    FROM dbo."clientinvoicequeryfile" t
+    WHERE ($1 IS NULL OR t."clientinvoicequeryid" = $1)
+    ORDER BY t."clientinvoicequeryfileid"
+$$;
+
+-- Silos/FailureCategory
+CREATE TYPE dbo."usp_getfailurecategory_row" AS ("failurecategorydesc" text, "failurecategoryid" integer, "failurecategoryname" text, "failurecode" text, "isactive" boolean, "serviceitemtypeid" integer, "iscleaningcheck" boolean, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean);
+CREATE FUNCTION dbo."usp_getfailurecategory"("failurecategoryid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getfailurecategory_row" LANGUAGE sql STABLE AS $$
+    SELECT t."failurecategorydesc",
+           t."failurecategoryid",
+           t."failurecategoryname",
+           t."failurecode",
+           t."isactive",
+           t."serviceitemtypeid",
+           t."iscleaningcheck",
+           t."isinvoiceasmajorrepair",
+           t."isinvoiceaspaintrepairboss",
+           t."isinvoiceaspaintrepaircannister"
+    FROM dbo."failurecategory" t
+    WHERE ($1 IS NULL OR t."failurecategoryid" = $1)
+    ORDER BY t."failurecategoryid"
+$$;
+
+-- Silos/FailureCategory_ByServiceItem: the failure category of that code among the service item's type.
+CREATE TYPE dbo."usp_getfailurecategory_byserviceitem_row" AS ("compositefailurecode" text, "serviceitemid" integer, "salesorderlineid" integer, "iscritical" boolean, "ispass" boolean);
+CREATE FUNCTION dbo."usp_getfailurecategory_byserviceitem"("compositefailurecode" text DEFAULT NULL, "serviceitemid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getfailurecategory_byserviceitem_row" LANGUAGE sql STABLE AS $$
+    SELECT coalesce(t."compositefailurecode", t."failurecode"), $2, $3, t."iscritical", t."ispass"
+    FROM dbo."failurecategory" t
+    WHERE ($1 IS NULL OR upper(btrim($1)) IN (upper(t."compositefailurecode"), upper(t."failurecode")))
+      AND ($2 IS NULL OR t."serviceitemtypeid" = (SELECT s."serviceitemtypeid" FROM dbo."serviceitem" s WHERE s."serviceitemid" = $2))
+    ORDER BY t."failurecategoryid"
+$$;
+
+-- Silos/Manufacturer_ByAssetModel
+CREATE TYPE dbo."usp_getmanufacturer_byassetmodel_row" AS ("assetmodelid" integer, "manufacturerid" integer, "manufacturername" text);
+CREATE FUNCTION dbo."usp_getmanufacturer_byassetmodel"("assetmodelid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmanufacturer_byassetmodel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."manufacturerid",
+           t."manufacturername"
+    FROM dbo."manufacturer" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+    ORDER BY t."manufacturerid"
+$$;
+
+-- Silos/Manufacturer_ByModelGroupOrAssetModel
+CREATE TYPE dbo."usp_getmanufacturer_bymodelgrouporassetmodel_row" AS ("assetmodelid" integer, "manufacturerid" integer, "manufacturername" text, "modelgroupid" integer);
+CREATE FUNCTION dbo."usp_getmanufacturer_bymodelgrouporassetmodel"("assetmodelid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmanufacturer_bymodelgrouporassetmodel_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelid",
+           t."manufacturerid",
+           t."manufacturername",
+           t."modelgroupid"
+    FROM dbo."manufacturer" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."modelgroupid" = $2)
+    ORDER BY t."manufacturerid"
+$$;
+
+-- Silos/RepatAssetAction_InvalidImport
+CREATE TYPE dbo."usp_getrepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "rowno" integer, "shorterrormessage" text, "repatassetactionid" integer, "repatassetactionimportid" integer);
+CREATE FUNCTION dbo."usp_getrepatassetaction_invalidimport"("repatassetactionid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getrepatassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetserialno",
+           t."errormessage",
+           t."rowno",
+           t."shorterrormessage",
+           t."repatassetactionid",
+           t."repatassetactionimportid"
+    FROM dbo."repatassetaction" t
+    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
+    ORDER BY t."repatassetactionid"
+$$;
+
+-- Silos/SalesOrderLine_ByAssetID
+CREATE TYPE dbo."usp_getsalesorderline_byassetid_row" AS ("assetid" integer, "assetmatchtypename" text, "assetstatusname" text, "consignmentclientname" text, "salesorderid" integer, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text, "compositedeliverydate" date, "dispatchorderid" integer, "hasdispatchorderid" integer, "dispatchordernotext" text, "noofcaps" integer, "salesordertypename" text, "salesorderno" integer, "isinstock" boolean, "hastransferfromsalesorderid" integer, "islast" boolean, "assetinstanceid" integer, "returnreasonname" text, "trackingcode" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_byassetid"("assetid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_byassetid_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."salesorderid",
+           t."salesorderlineid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."trafficlightid",
+           t."weighbridgeticketname",
+           t."compositedeliverydate",
+           t."dispatchorderid",
+           t."hasdispatchorderid",
+           t."dispatchordernotext",
+           t."noofcaps",
+           t."salesordertypename",
+           t."salesorderno",
+           t."isinstock",
+           t."hastransferfromsalesorderid",
+           t."islast",
+           t."assetinstanceid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."trackingcode"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_DispatchApprovalList
+CREATE TYPE dbo."usp_getsalesorderline_dispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "isselected" boolean, "ownerclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "weighbridgeticketname" text, "assetmodelname" text, "manufacturername" text, "manufacturerid" integer, "locationid" integer, "isallcriticalfail" boolean, "badgeclientname" text, "labelclientname" text, "filterassetmatchtypeid" integer, "assetmatchtypename" text, "isinstorage" boolean, "isnotinstorage" boolean, "failurecategoryid" integer, "failurecategoryname" text, "filterassetstatusid" integer, "locationname" text, "dispatchorderid" integer, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "isrepatriation" boolean, "consignmentclientname" text, "stocklocationfullname" text, "stocklocationname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "modelgroupname" text, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer, "servicecontractname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_dispatchapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."consignmentclientid",
+           t."isselected",
+           t."ownerclientid",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."trafficlightid",
+           t."weighbridgeticketname",
+           t."assetmodelname",
+           t."manufacturername",
+           t."manufacturerid",
+           t."locationid",
+           t."isallcriticalfail",
+           t."badgeclientname",
+           t."labelclientname",
+           t."filterassetmatchtypeid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."isinstorage",
+           t."isnotinstorage",
+           t."failurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."failurecategoryid"),
+           t."filterassetstatusid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."dispatchorderid",
+           t."handlingunitstocklocationname",
+           t."repatassetdecisionid",
+           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."repatassetdecisionid"),
+           t."isrepatriation",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."stocklocationfullname",
+           t."stocklocationname",
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."modelgroupid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."workflowtypeid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."assetserialno" = $2) AND ($3 IS NULL OR t."assettypeid" = $3) AND ($4 IS NULL OR t."consignmentclientid" = $4) AND ($5 IS NULL OR t."ownerclientid" = $5) AND ($6 IS NULL OR t."salesorderid" = $6) AND ($7 IS NULL OR t."manufacturerid" = $7) AND ($8 IS NULL OR t."locationid" = $8) AND ($12 IS NULL OR t."failurecategoryid" = $12) AND ($14 IS NULL OR t."dispatchorderid" = $14) AND ($15 IS NULL OR t."handlingunitstocklocationname" = $15) AND ($16 IS NULL OR t."repatassetdecisionid" = $16) AND ($18 IS NULL OR t."stocklocationname" = $18) AND ($19 IS NULL OR t."returnreasonid" = $19) AND ($20 IS NULL OR t."modelgroupid" = $20) AND ($21 IS NULL OR t."workflowtypeid" = $21) AND ($22 IS NULL OR t."servicecontractid" = $22)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_Repatriated_ReportList
+CREATE TYPE dbo."usp_getsalesorderline_repatriated_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatriated_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatriated_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assettypename",
+           t."salesorderid",
+           t."totalassetcount"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_RepatriationTransferList
+CREATE TYPE dbo."usp_getsalesorderline_repatriationtransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientid" integer, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "consignmentclientid" integer, "handlingunitstocklocationname" text, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatriationtransferlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isnotpendingtransfer" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatriationtransferlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."currentsalesorderid",
+           t."currentservicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."currentservicecontractid"),
+           t."filterassetstatusid",
+           t."isnotpendingtransfer",
+           t."ispendingtransfer",
+           t."isselected",
+           t."labelclientname",
+           t."locationid",
+           t."manufacturerid",
+           t."manufacturername",
+           t."ownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           t."pendingtransfersalesorderid",
+           t."pendingtransfersalesorderno",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."salesorderno",
+           t."stockcagestocklocationname",
+           t."trafficlightid",
+           t."consignmentclientid",
+           t."handlingunitstocklocationname",
+           t."criticalfailurecategoryid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."stocklayerstocklocationfullname"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."assetserialno" = $2) AND ($3 IS NULL OR t."assettypeid" = $3) AND ($4 IS NULL OR t."currentsalesorderid" = $4) AND ($5 IS NULL OR t."currentservicecontractid" = $5) AND ($8 IS NULL OR t."locationid" = $8) AND ($9 IS NULL OR t."manufacturerid" = $9) AND ($10 IS NULL OR t."ownerclientid" = $10) AND ($11 IS NULL OR t."salesorderid" = $11) AND ($12 IS NULL OR t."stockcagestocklocationname" = $12) AND ($13 IS NULL OR t."consignmentclientid" = $13) AND ($14 IS NULL OR t."handlingunitstocklocationname" = $14) AND ($15 IS NULL OR t."criticalfailurecategoryid" = $15)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/ServiceItem
+CREATE FUNCTION dbo."usp_getserviceitem"("serviceitemid" integer DEFAULT NULL)
+RETURNS SETOF dbo."serviceitem" LANGUAGE sql STABLE AS $$
+    SELECT t.* FROM dbo."serviceitem" t
+    WHERE ($1 IS NULL OR t."serviceitemid" = $1)
+    ORDER BY t."serviceitemid"
+$$;
+
+-- Silos/StockLocation_DispatchLayerList
+CREATE TYPE dbo."usp_getstocklocation_dispatchlayerlist_row" AS ("assetcount" integer, "dispatchlayercompletedtext" text, "dispatchpalletstocklocationid" integer, "isactive" boolean, "isdispatchlayercomplete" boolean, "isnotdispatchlayercomplete" boolean, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "stocklocationno" integer, "assettypename" text);
+CREATE FUNCTION dbo."usp_getstocklocation_dispatchlayerlist"("dispatchpalletstocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_dispatchlayerlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetcount",
+           t."dispatchlayercompletedtext",
+           t."dispatchpalletstocklocationid",
+           t."isactive",
+           t."isdispatchlayercomplete",
+           t."isnotdispatchlayercomplete",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
+           t."trafficlightid",
+           t."stocklocationno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid")
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."dispatchpalletstocklocationid" = $1)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StockLocation_DispatchLayerSimpleList
+CREATE TYPE dbo."usp_getstocklocation_dispatchlayersimplelist_row" AS ("dispatchpalletstocklocationid" integer, "isactive" boolean, "stocklocationid" integer, "stocklocationname" text);
+CREATE FUNCTION dbo."usp_getstocklocation_dispatchlayersimplelist"("dispatchpalletstocklocationid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_dispatchlayersimplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."dispatchpalletstocklocationid",
+           t."isactive",
+           t."stocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
+    FROM dbo."stocklocation" t
+    WHERE ($1 IS NULL OR t."dispatchpalletstocklocationid" = $1) AND ($2 IS NULL OR t."isactive" = $2)
+    ORDER BY t."stocklocationid"
+$$;
+
+-- Silos/StocktakeItem_FullList
+CREATE TYPE dbo."usp_getstocktakeitem_fulllist_row" AS ("addeddatetime" timestamp, "compositestocktakeitemid" integer, "dispatchpalletstocklocationid" integer, "handlingunitstocklocationid" integer, "iscurrentuser" boolean, "isrecent" boolean, "stockcagestocklocationid" integer, "stocklocationname" text, "stocktakeitemid" integer, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "addedbyuserinitials" text, "parenthandlingunitstocklocationname" text, "stocklocationtypename" text, "expectedstocklocationstocklocationfullname" text, "ishandlingunit" boolean, "isnotdeliverypallet" boolean, "isstockcage" boolean, "isdispatchpallet" boolean, "canbedeleted" boolean, "stocktakeitemstatusid" integer, "stocktakeid" integer, "stocklocationstocklocationname" text, "isallnotpending" boolean, "isallpending" boolean);
+CREATE FUNCTION dbo."usp_getstocktakeitem_fulllist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL, "parenthandlingunitstocklocationname" text DEFAULT NULL, "stocktakeitemstatusid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, "isallnotpending" boolean DEFAULT NULL, "isallpending" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocktakeitem_fulllist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addeddatetime",
+           t."compositestocktakeitemid",
+           t."dispatchpalletstocklocationid",
+           t."handlingunitstocklocationid",
+           t."iscurrentuser",
+           t."isrecent",
+           t."stockcagestocklocationid",
+           t."stocklocationname",
+           t."stocktakeitemid",
+           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
+           t."stocktakestocklocationid",
+           t."trafficlightid",
+           t."addedbyuserinitials",
+           t."parenthandlingunitstocklocationname",
+           t."stocklocationtypename",
+           t."expectedstocklocationstocklocationfullname",
+           t."ishandlingunit",
+           t."isnotdeliverypallet",
+           t."isstockcage",
+           t."isdispatchpallet",
+           t."canbedeleted",
+           t."stocktakeitemstatusid",
+           t."stocktakeid",
+           t."stocklocationstocklocationname",
+           t."isallnotpending",
+           t."isallpending"
+    FROM dbo."stocktakeitem" t
+    WHERE ($3 IS NULL OR t."stocktakestocklocationid" = $3) AND ($4 IS NULL OR t."parenthandlingunitstocklocationname" = $4) AND ($5 IS NULL OR t."stocktakeitemstatusid" = $5) AND ($6 IS NULL OR t."stocktakeid" = $6)
+    ORDER BY t."stocktakeitemid"
+$$;
+
+-- Silos/YNAnswer_YesNo
+CREATE TYPE dbo."usp_getynanswer_yesno_row" AS ("ynanswerid" integer, "ynanswername" text, "isno" boolean, "isyes" boolean);
+CREATE FUNCTION dbo."usp_getynanswer_yesno"("ynanswerid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getynanswer_yesno_row" LANGUAGE sql STABLE AS $$
+    SELECT t."ynanswerid",
+           t."ynanswername",
+           t."isno",
+           t."isyes"
+    FROM dbo."ynanswer" t
+    WHERE ($1 IS NULL OR t."ynanswerid" = $1)
+    ORDER BY t."ynanswerid"
+$$;

@@ -1,0 +1,161 @@
+-- Procedures the reports and the SQL timeout alert read (GALROREN/Common/Reports, Jobs.SQLTimeoutAlert),
+-- written from their Silos' parameters and Fields. 210_functions_silos.sql leaves these procedures to this
+-- file.
+
+-- Silos/DBUser_List (report DBUser.Excel, the users screen): the users with their role, client and
+-- default location. DBSearchText matches the user name, display name, initials or e-mail address;
+-- IsNotSystem leaves out the System roles' users; IsCompositeActive the inactive ones;
+-- IsUseCase4Authorised keeps the authorised ones only.
+CREATE TYPE dbo.usp_permissions_getdbuser_list_row AS (dbuserid integer, defaultlocationname text, displayname text,
+        emailaddress text, isautocollapsefilterpanel boolean, isautocollapseleftmenu boolean, isnotsystem boolean,
+        officephone text, userinitials text, username text, userroleid integer, userrolename text, iswebuser boolean,
+        trafficlightid integer, clientname text, hastwofactor boolean, addedtext text, istestsystemuser boolean,
+        hasdropdown boolean, canhaveadminpasswordreset boolean, isalllocked boolean, iscompositeactive boolean,
+        isnotverified boolean, userstatusname text, canhavetwofactorauthenticatoremail boolean,
+        lastlogindatetime timestamp, isusecase4authorised boolean);
+CREATE FUNCTION dbo.usp_Permissions_GetDBUser_List(dbsearchtext text DEFAULT NULL, isnotsystem boolean DEFAULT NULL,
+        userroleid integer DEFAULT NULL, iscompositeactive boolean DEFAULT NULL, isusecase4authorised boolean DEFAULT NULL)
+RETURNS SETOF dbo.usp_permissions_getdbuser_list_row LANGUAGE sql STABLE AS $$
+    SELECT u.DBUserID, l.locationname, u.DisplayName, u.EmailAddress, u.IsAutoCollapseFilterPanel, u.IsAutoCollapseLeftMenu,
+           NOT r.IsSystem, u.OfficePhone, u.UserInitials, u.UserName, u.UserRoleID, r.UserRoleName, r.IsWebUser,
+           CASE WHEN NOT u.IsActive OR u.IsUnauthorised THEN 3 WHEN u.IsNotVerified THEN 2 ELSE 1 END,
+           c.clientname, u.HasTwoFactor, to_char(u.AddedDateTime, 'DD/MM/YYYY HH24:MI'), u.istestsystemuser,
+           false, u.IsActive AND u.EmailAddress IS NOT NULL, u.IsUnauthorised, u.IsActive AND NOT u.IsUnauthorised,
+           u.IsNotVerified,
+           CASE WHEN NOT u.IsActive THEN 'Inactive' WHEN u.IsUnauthorised THEN 'Locked' WHEN u.IsNotVerified THEN 'Not Verified'
+                ELSE 'Active' END,
+           u.HasTwoFactor AND u.DefaultTwoFactorTypeID = 2 AND u.EmailAddress IS NOT NULL, u.LastLoginDateTime,
+           u.IsUseCase4Authorised
+    FROM dbo.DBUser u JOIN dbo.DBUserRole r ON r.UserRoleID = u.UserRoleID
+        LEFT JOIN dbo.location l ON l.locationid = u.DefaultLocationID LEFT JOIN dbo.client c ON c.clientid = u.ClientID
+    WHERE ($1 IS NULL OR concat_ws(' ', u.UserName, u.DisplayName, u.UserInitials, u.EmailAddress) ILIKE '%' || $1 || '%')
+      AND (NOT coalesce($2, false) OR NOT r.IsSystem)
+      AND ($3 IS NULL OR u.UserRoleID = $3)
+      AND (NOT coalesce($4, false) OR (u.IsActive AND NOT u.IsUnauthorised))
+      AND (NOT coalesce($5, false) OR u.IsUseCase4Authorised)
+    ORDER BY u.DisplayName
+$$;
+
+-- Silos/AssetStatus_CurrentList (report AssetStatus_Current, Work In Progress): every asset status with the
+-- number of assets standing in it, of the type, clients, service type, model and manufacturer asked for.
+-- IsNotPendingDelivery leaves out the orders not delivered yet (cancelled, open, confirmed, scheduled).
+CREATE TYPE dbo.usp_getassetstatus_currentlist_row AS (assetmodelid integer, assetstatusid integer, assetstatusname text,
+        assettypeid integer, assettypename text, consignmentclientid integer, hastotalcount boolean,
+        isnotpendingdelivery boolean, manufacturerid integer, ownerclientid integer, servicetypeid integer, totalcount integer);
+CREATE FUNCTION dbo.usp_GetAssetStatus_CurrentList(assetstatusid integer DEFAULT NULL, assettypeid integer DEFAULT NULL,
+        consignmentclientid integer DEFAULT NULL, ownerclientid integer DEFAULT NULL, isnotpendingdelivery boolean DEFAULT NULL,
+        servicetypeid integer DEFAULT NULL, consignmentarrivalfromdate date DEFAULT NULL, consignmentarrivaltodate date DEFAULT NULL,
+        processingcompletefromdate date DEFAULT NULL, processingcompletetodate date DEFAULT NULL,
+        assetmodelid integer DEFAULT NULL, manufacturerid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getassetstatus_currentlist_row LANGUAGE sql STABLE AS $$
+    SELECT $11, s.assetstatusid, s.assetstatusname, $2, (SELECT t.assettypename FROM dbo.assettype t WHERE t.assettypeid = $2),
+           $3, n.total > 0, $5, $12, $4, $6, n.total
+    FROM dbo.assetstatus s
+    CROSS JOIN LATERAL (SELECT count(*)::int AS total FROM dbo.asset a
+        WHERE a.assetstatusid = s.assetstatusid
+          AND ($2 IS NULL OR a.assettypeid = $2) AND ($3 IS NULL OR a.consignmentclientid = $3)
+          AND ($4 IS NULL OR a.ownerclientid = $4) AND ($11 IS NULL OR a.assetmodelid = $11)
+          AND ($12 IS NULL OR a.manufacturerid = $12)
+          AND ($6 IS NULL OR (SELECT c.servicetypeid FROM dbo.servicecontract c WHERE c.servicecontractid = a.servicecontractid) = $6)
+          AND ($7 IS NULL OR a.compositedeliverydate >= $7) AND ($8 IS NULL OR a.compositedeliverydate <= $8)
+          AND ($9 IS NULL OR a.lastprocesseddate >= $9) AND ($10 IS NULL OR a.lastprocesseddate <= $10)) n
+    WHERE ($1 IS NULL OR s.assetstatusid = $1)
+      AND (NOT coalesce($5, false) OR s.assetstatusid NOT IN (1, 2, 3, 28))
+    ORDER BY s.assetstatusid
+$$;
+
+-- Silos/CalcStockLocation_StockAnalysis (report StockLocation_StockAnalysis): per stock cage and handling
+-- unit, the assets in stock in it and how far they are: destruction approved, dispatch approved,
+-- processing complete, other; the open stocktake it is on.
+CREATE TYPE dbo.usp_getcalcstocklocation_stockanalysis_row AS (calcstocklocationstockanalysisid integer,
+        stocklocationid integer, stocklocationname text, locationid integer, locationname text, consignmentclientid integer,
+        consignmentclientname text, assettypeid integer, assettypename text, assetstatusname text, assetcount integer,
+        hasasset boolean, hasmixedstatus boolean, isstockcage boolean, ishandlingunit boolean,
+        parentstocklocationstocklocationid integer, parentstocklocationstocklocationname text,
+        destructionapprovedpercent numeric, dispatchapprovedpercent numeric, processingcompletepercent numeric,
+        otherstatuspercent numeric, isalldestructionapproved boolean, isalldispatchapproved boolean,
+        compositelastprocesseddate date, isonopenstocktake boolean, isnotonopenstocktake boolean,
+        lastopenstocktakeid integer, lastopenstocktakeref text);
+CREATE FUNCTION dbo.usp_GetCalcStockLocation_StockAnalysis(consignmentclientid integer DEFAULT NULL,
+        hasmixedstatus boolean DEFAULT NULL, locationid integer DEFAULT NULL,
+        parentstocklocationstocklocationid integer DEFAULT NULL, stocklocationname text DEFAULT NULL,
+        assettypeid integer DEFAULT NULL, isalldestructionapproved boolean DEFAULT NULL,
+        isalldispatchapproved boolean DEFAULT NULL, hasasset boolean DEFAULT NULL)
+RETURNS SETOF dbo.usp_getcalcstocklocation_stockanalysis_row LANGUAGE sql STABLE AS $$
+    WITH held AS (
+        SELECT s.stocklocationid, a.assetstatusid, a.isdestructionapproved, a.assettypeid, a.lastprocesseddate,
+               coalesce(l.isdispatchapproved, false) AS isdispatchapproved
+        FROM dbo.stocklocation s
+        JOIN dbo.asset a ON coalesce(a.isinstock, true)
+            AND ((s.stocklocationtypeid = 3 AND a.stockcagestocklocationid = s.stocklocationid)
+              OR (s.stocklocationtypeid = 7 AND a.handlingunitstocklocationid = s.stocklocationid))
+        LEFT JOIN dbo.salesorderline l ON l.salesorderlineid = a.salesorderlineid),
+    counted AS (
+        SELECT h.stocklocationid, count(*)::int AS n, count(DISTINCT h.assetstatusid) AS statuses,
+               min(h.assetstatusid) AS statusid, min(h.assettypeid) AS typeid, max(h.lastprocesseddate) AS lastdate,
+               count(*) FILTER (WHERE h.isdestructionapproved) AS destruction,
+               count(*) FILTER (WHERE h.isdispatchapproved) AS dispatch,
+               count(*) FILTER (WHERE h.assetstatusid = 15) AS complete
+        FROM held h GROUP BY h.stocklocationid),
+    rows AS (
+        SELECT s.stocklocationid, s.stocklocationname, s.locationid, s.consignmentclientid, s.parentstocklocationid,
+               s.stocklocationtypeid, coalesce(c.n, 0) AS n, coalesce(c.statuses, 0) AS statuses, c.statusid,
+               c.typeid, c.lastdate, coalesce(c.destruction, 0) AS destruction,
+               coalesce(c.dispatch, 0) AS dispatch, coalesce(c.complete, 0) AS complete,
+               (SELECT t.stocktakeid FROM dbo.stocktakestocklocation x JOIN dbo.stocktake t ON t.stocktakeid = x.stocktakeid
+                WHERE x.stocklocationid = s.stocklocationid AND NOT t.iscomplete AND NOT t.iscancelled
+                ORDER BY t.stocktakeid DESC LIMIT 1) AS stocktakeid
+        FROM dbo.stocklocation s LEFT JOIN counted c ON c.stocklocationid = s.stocklocationid
+        WHERE s.stocklocationtypeid IN (3, 7) AND coalesce(s.isactive, true))
+    SELECT r.stocklocationid, r.stocklocationid, r.stocklocationname, r.locationid,
+           (SELECT l.locationname FROM dbo.location l WHERE l.locationid = r.locationid), r.consignmentclientid,
+           (SELECT c.clientname FROM dbo.client c WHERE c.clientid = r.consignmentclientid), r.typeid,
+           (SELECT t.assettypename FROM dbo.assettype t WHERE t.assettypeid = r.typeid),
+           CASE WHEN r.statuses > 1 THEN 'Mixed' ELSE (SELECT s.assetstatusname FROM dbo.assetstatus s WHERE s.assetstatusid = r.statusid) END,
+           r.n, r.n > 0, r.statuses > 1, r.stocklocationtypeid = 3, r.stocklocationtypeid = 7,
+           r.parentstocklocationid, (SELECT p.stocklocationname FROM dbo.stocklocation p WHERE p.stocklocationid = r.parentstocklocationid),
+           round(100.0 * r.destruction / nullif(r.n, 0), 1), round(100.0 * r.dispatch / nullif(r.n, 0), 1),
+           round(100.0 * r.complete / nullif(r.n, 0), 1),
+           round(100.0 * (r.n - greatest(r.destruction, r.dispatch, r.complete)) / nullif(r.n, 0), 1),
+           r.n > 0 AND r.destruction = r.n, r.n > 0 AND r.dispatch = r.n, r.lastdate,
+           r.stocktakeid IS NOT NULL, r.stocktakeid IS NULL, r.stocktakeid,
+           (SELECT t.stocktakeref FROM dbo.stocktake t WHERE t.stocktakeid = r.stocktakeid)
+    FROM rows r
+    WHERE ($1 IS NULL OR r.consignmentclientid = $1) AND (NOT coalesce($2, false) OR r.statuses > 1)
+      AND ($3 IS NULL OR r.locationid = $3) AND ($4 IS NULL OR r.parentstocklocationid = $4)
+      AND ($5 IS NULL OR upper(r.stocklocationname) = upper(btrim($5))) AND ($6 IS NULL OR r.typeid = $6)
+      AND (NOT coalesce($7, false) OR (r.n > 0 AND r.destruction = r.n))
+      AND (NOT coalesce($8, false) OR (r.n > 0 AND r.dispatch = r.n)) AND (NOT coalesce($9, false) OR r.n > 0)
+    ORDER BY r.stocklocationid
+$$;
+
+-- Silos/ErrorLog_SQLTimeoutAlertText (job SQLTimeoutAlert): one summary row of the SQL timeouts logged in
+-- the last hour (error type 15, or SqlClient's error number -2); an alert from Config.SQLTimeoutAlertCount
+-- of them (one when unset), raised further from Config.SQLTimeoutElevateCount.
+CREATE TYPE dbo.usp_system_geterrorlog_sqltimeoutalerttext_row AS (alertemailaddress text, fromdatetime timestamp,
+        isalert boolean, timeoutalerttext text, todatetime timestamp, iselevate boolean);
+CREATE FUNCTION dbo.usp_System_GetErrorLog_SQLTimeoutAlertText()
+RETURNS SETOF dbo.usp_system_geterrorlog_sqltimeoutalerttext_row LANGUAGE sql STABLE AS $$
+    WITH span AS (SELECT localtimestamp - interval '1 hour' AS fromdt, localtimestamp AS todt),
+    n AS (SELECT count(*)::int AS timeouts, count(DISTINCT e.EventName)::int AS events FROM dbo.ErrorLog e, span
+          WHERE (e.ErrorTypeID = 15 OR e.ErrorNo = -2) AND e.ErrorDateTime > span.fromdt AND e.ErrorDateTime <= span.todt),
+    cfg AS (SELECT c.AlertEmailAddress, c.SQLTimeoutAlertCount, c.SQLTimeoutElevateCount FROM dbo.Config c ORDER BY c.ConfigID LIMIT 1)
+    SELECT cfg.AlertEmailAddress, span.fromdt,
+           n.timeouts > 0 AND n.timeouts >= coalesce(cfg.SQLTimeoutAlertCount, 1),
+           format('%s SQL timeout(s) in %s procedure(s) between %s and %s', n.timeouts, n.events,
+                  to_char(span.fromdt, 'DD/MM/YYYY HH24:MI'), to_char(span.todt, 'DD/MM/YYYY HH24:MI')),
+           span.todt, cfg.SQLTimeoutElevateCount IS NOT NULL AND n.timeouts >= cfg.SQLTimeoutElevateCount
+    FROM span, n LEFT JOIN cfg ON true
+$$;
+
+-- Silos/Config_AssetEventToDateTime (job AssetEventReportGenerator): the asset event report's period moves
+-- on, from where the last one ended (else the start of yesterday) to now; CSVReportHelper.ExportAssetEvent
+-- names its file by the period's end.
+CREATE FUNCTION dbo.usp_System_ProcessConfig_AssetEventToDateTime()
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.Config SET AssetEventFromDateTime = coalesce(AssetEventToDateTime, date_trunc('day', localtimestamp) - interval '1 day'),
+                          AssetEventToDateTime = localtimestamp
+$$;
+
+-- The period of the last asset event report, which ExportAssetEvent reads before any report ran.
+UPDATE dbo.Config SET AssetEventToDateTime = coalesce(AssetEventToDateTime, date_trunc('day', localtimestamp));
