@@ -62,6 +62,7 @@ Public Class MainForm
         WFSV.MainThreadId = Threading.Thread.CurrentThread.ManagedThreadId
         Text = WFSV.AppTitle
         SetAPSVDelegates()
+        APSV.ReportImage = New Drawing.Bitmap(200, 60) ' the reports' logo: the program's art is missing, a blank placeholder
         WFSV.LogUserActivity = AddressOf LogUserActivity
 
         If Not Login() Then
