@@ -1,18 +1,22 @@
 #!/usr/bin/env bash
 # Starts the program with the stand-ins it needs: builds everything, builds and starts the database
 # (database/setup.sh), the SQL Server, security web service, conveyor web service and scheduler stand-ins
-# and the SFTP server (stubs/Sftp) on loopback, points the app instance at them, then runs the program
-# (under Xvfb where there is no display).
+# and the SFTP server (stubs/Sftp) on loopback, the label printer (CUPS) and the desktop's opener and
+# capture apps (stubs/Desktop), points the app instance at them, then runs the program (under Xvfb where
+# there is no display).
 set -euo pipefail
 cd "$(dirname "$0")"
 PGPORT="${GALROREN_PGPORT:-54320}" SQLPORT="${GALROREN_SQLPORT:-14330}" SECPORT="${GALROREN_SECURITY_PORT:-54380}" CONVPORT="${GALROREN_CONVEYOR_PORT:-54390}"
 SFTPPORT="${GALROREN_SFTP_PORT:-54322}"
 dotnet build GALROREN.slnx -nologo -v q >/dev/null
+bash stubs/Desktop/printer.sh || echo "no label printer (CUPS): printing will fail" >&2
 database/setup.sh --port "$PGPORT" --security-port "$SECPORT" --conveyor-port "$CONVPORT" --sftp-port "$SFTPPORT"
 stubs/Sftp/sftp.sh --port "$SFTPPORT" || echo "start.sh: no SFTP server (stubs/Sftp/sftp.sh needs root)" >&2
 mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe --port "$SQLPORT" --pg-port "$PGPORT" & sql=$!
 mono stubs/SecurityWebService/bin/Debug/net48/SecurityWebService.exe --port "$SECPORT" --pg-port "$PGPORT" & sec=$!
 mono stubs/ConveyorWebService/bin/Debug/net48/ConveyorWebService.exe --port "$CONVPORT" --pg-port "$PGPORT" & conv=$!
+# the desktop's opener and capture apps (stubs/Desktop) are found on the PATH
+export PATH="$PWD/stubs/Desktop/bin/Debug/net48/path:$PATH"
 export LANG=en_GB.UTF-8 MONO_IOMAP=all GALROREN_DBSERVER="127.0.0.1,$SQLPORT" GALROREN_SECURITYWEBSERVICEURL="http://127.0.0.1:$SECPORT/"
 mono stubs/Scheduler/bin/Debug/net48/Scheduler.exe & sch=$!
 trap 'kill $sql $sec $conv $sch 2>/dev/null; stubs/Sftp/sftp.sh --stop 2>/dev/null' EXIT
