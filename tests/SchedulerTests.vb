@@ -150,7 +150,7 @@ Public Class SchedulerTests
     Dim silentID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", "No Recipient " & suffix))
     Scalar("INSERT INTO dbo.Contact (ClientID, ContactName, EmailAddress, IsActive, IsForeignAssetRecipient) VALUES (@p0, 'Goods In', @p1, true, true)",
            clientID, $"goods-{suffix}@example.test")
-    Dim sql = "INSERT INTO dbo.SalesOrderLine (AssetSerialNo, ConsignmentClientID, ForeignAssetStatusID) VALUES (@p0, @p1, 1) RETURNING SalesOrderLineID"
+    Dim sql = "INSERT INTO dbo.SalesOrderLine (AssetSerialNo, ConsignmentClientID, ForeignAssetStatusID, CheckedInDate, IsForeignAsset) VALUES (@p0, @p1, 1, localtimestamp, true) RETURNING SalesOrderLineID"
     Dim line = CInt(Scalar(sql, "FA" & suffix, clientID))
     Dim silent = CInt(Scalar(sql, "NR" & suffix, silentID))
     OpenDataLayer()
