@@ -16,6 +16,7 @@ BEGIN
         SELECT s.stocklocationid INTO v_layer FROM dbo.stocklocation s
         WHERE s.parentstocklocationid = v_cage AND s.stocklocationtypeid = 4 AND s.stocklocationname = btrim(l.stocklayerstocklocationname);
         IF v_cage IS NOT NULL AND v_layer IS NULL THEN
+            CONTINUE WHEN coalesce($1, $3, $4, $6) IS NULL; -- the overnight run passes over a line it cannot place
             RAISE EXCEPTION '*Stock Cage ''%'' has no layer ''%''', l.stockcagestocklocationname, l.stocklayerstocklocationname;
         END IF;
         SELECT a.stocklayerstocklocationid, a.stockcagestocklocationid INTO v_old, v_oldcage FROM dbo.asset a WHERE a.assetid = l.assetid;
