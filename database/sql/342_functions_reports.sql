@@ -36,9 +36,11 @@ RETURNS SETOF dbo.usp_permissions_getdbuser_list_row LANGUAGE sql STABLE AS $$
     ORDER BY u.DisplayName
 $$;
 
--- Silos/AssetStatus_CurrentList (report AssetStatus_Current, Work In Progress): every asset status with the
--- number of assets standing in it, of the type, clients, service type, model and manufacturer asked for.
--- IsNotPendingDelivery leaves out the orders not delivered yet (cancelled, open, confirmed, scheduled).
+-- Silos/AssetStatus_CurrentList (report AssetStatus_Current, Work In Progress): per asset type and asset
+-- status, the number of assets standing in it, of the clients, service type, model and manufacturer asked
+-- for. The Silo's cache serves one type from the rows of all types, and on-site only (IsNotPendingDelivery:
+-- not the orders still to be delivered: cancelled, open, confirmed, scheduled) from the rows of all
+-- statuses, so each row carries its type and whether it is on site.
 CREATE TYPE dbo.usp_getassetstatus_currentlist_row AS (assetmodelid integer, assetstatusid integer, assetstatusname text,
         assettypeid integer, assettypename text, consignmentclientid integer, hastotalcount boolean,
         isnotpendingdelivery boolean, manufacturerid integer, ownerclientid integer, servicetypeid integer, totalcount integer);
@@ -48,20 +50,19 @@ CREATE FUNCTION dbo.usp_GetAssetStatus_CurrentList(assetstatusid integer DEFAULT
         processingcompletefromdate date DEFAULT NULL, processingcompletetodate date DEFAULT NULL,
         assetmodelid integer DEFAULT NULL, manufacturerid integer DEFAULT NULL)
 RETURNS SETOF dbo.usp_getassetstatus_currentlist_row LANGUAGE sql STABLE AS $$
-    SELECT $11, s.assetstatusid, s.assetstatusname, $2, (SELECT t.assettypename FROM dbo.assettype t WHERE t.assettypeid = $2),
-           $3, n.total > 0, $5, $12, $4, $6, n.total
-    FROM dbo.assetstatus s
+    SELECT $11, s.assetstatusid, s.assetstatusname, t.assettypeid, t.assettypename, $3, n.total > 0,
+           s.assetstatusid NOT IN (1, 2, 3, 28), $12, $4, $6, n.total
+    FROM dbo.assetstatus s CROSS JOIN dbo.assettype t
     CROSS JOIN LATERAL (SELECT count(*)::int AS total FROM dbo.asset a
-        WHERE a.assetstatusid = s.assetstatusid
-          AND ($2 IS NULL OR a.assettypeid = $2) AND ($3 IS NULL OR a.consignmentclientid = $3)
-          AND ($4 IS NULL OR a.ownerclientid = $4) AND ($11 IS NULL OR a.assetmodelid = $11)
-          AND ($12 IS NULL OR a.manufacturerid = $12)
+        WHERE a.assetstatusid = s.assetstatusid AND a.assettypeid = t.assettypeid
+          AND ($3 IS NULL OR a.consignmentclientid = $3) AND ($4 IS NULL OR a.ownerclientid = $4)
+          AND ($11 IS NULL OR a.assetmodelid = $11) AND ($12 IS NULL OR a.manufacturerid = $12)
           AND ($6 IS NULL OR (SELECT c.servicetypeid FROM dbo.servicecontract c WHERE c.servicecontractid = a.servicecontractid) = $6)
           AND ($7 IS NULL OR a.compositedeliverydate >= $7) AND ($8 IS NULL OR a.compositedeliverydate <= $8)
           AND ($9 IS NULL OR a.lastprocesseddate >= $9) AND ($10 IS NULL OR a.lastprocesseddate <= $10)) n
-    WHERE ($1 IS NULL OR s.assetstatusid = $1)
+    WHERE ($1 IS NULL OR s.assetstatusid = $1) AND ($2 IS NULL OR t.assettypeid = $2)
       AND (NOT coalesce($5, false) OR s.assetstatusid NOT IN (1, 2, 3, 28))
-    ORDER BY s.assetstatusid
+    ORDER BY t.assettypeid, s.assetstatusid
 $$;
 
 -- Silos/CalcStockLocation_StockAnalysis (report StockLocation_StockAnalysis): per stock cage and handling

@@ -198,8 +198,9 @@ Namespace Helpers
                     If openFile = True Then
                         Dim oProc As New Process
                         ' UseShellExecute defaults to False on .NET Core, where a document path
-                        ' will not open in its associated program without it.
-                        oProc.StartInfo = New ProcessStartInfo(fileFullName) With {
+                        ' will not open in its associated program without it. The desktop's
+                        ' opener takes the path (Mono's shell-execute runs only programs).
+                        oProc.StartInfo = New ProcessStartInfo("explorer.exe", Chr(34) & fileFullName & Chr(34)) With {
                             .UseShellExecute = True
                         }
                         oProc.Start()

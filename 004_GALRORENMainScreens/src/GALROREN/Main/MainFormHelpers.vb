@@ -180,8 +180,9 @@ Public Module MainFormHelpers
         Exit Sub
       End If
 
-      ' Use Process.Start with UseShellExecute = true
-      Dim psi As New ProcessStartInfo(url) With {
+      ' Use Process.Start with UseShellExecute = true; the desktop's opener takes the URL (Mono's
+      ' shell-execute runs only programs)
+      Dim psi As New ProcessStartInfo("explorer.exe", Chr(34) & url & Chr(34)) With {
               .UseShellExecute = True
           }
       Dim p As New Process With {

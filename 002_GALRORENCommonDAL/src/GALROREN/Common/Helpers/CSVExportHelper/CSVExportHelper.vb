@@ -222,8 +222,9 @@ Public Class CSVExportHelper
 
         Try
             ' UseShellExecute is needed to open the file with its associated program, because the
-            ' .NET Core default is False.
-            Dim info = New ProcessStartInfo(FileFullName) With {.UseShellExecute = True}
+            ' .NET Core default is False. The desktop's opener takes the path (Mono's shell-execute
+            ' runs only programs).
+            Dim info = New ProcessStartInfo("explorer.exe", Chr(34) & FileFullName & Chr(34)) With {.UseShellExecute = True}
             Process.Start(info)
         Catch ex As Exception
             result = False
