@@ -380,7 +380,7 @@ Namespace Telerik.Reporting.Processing
                 Dim needed = lines.Count * lineH + padT + padB
                 If canGrow AndAlso needed > h Then h = needed
                 AddBox(prims, x, y, w, h, style)
-                If lines.Count > 0 Then
+                If lines.Count > 0 AndAlso text.Trim() <> "" Then
                     prims.Add(New Prim With {.Kind = PrimKind.Cell, .X = x, .Y = y, .W = w, .H = h, .Text = text, .Font = font,
                               .Value = value, .Format = TryCast(item, TextBox)?.Format})
                 End If
