@@ -1,5 +1,5 @@
--- Stock location labels (Silos/StockLocation_*Label, reports StockLocationLabel*, PickListLabel): the
--- stock location's own name and client, which the label prints above and in its barcode.
+-- Stock location labels (Silos/StockLocation_*Label, reports StockLocationLabel*): the stock location's own
+-- name and client, which the label prints above and in its barcode; a delivery pallet's order.
 -- 210_functions_silos.sql leaves these procedures to this file.
 
 -- A stock location is named by its type and number: a delivery pallet "D7", a cage "C12", its layers by
@@ -38,10 +38,13 @@ CREATE TYPE dbo.usp_getstocklocation_deliverypalletlabel_row AS (locationname te
         stocklocationnotext text, stocklocationtypename text, consignmentclientname text);
 CREATE FUNCTION dbo.usp_GetStockLocation_DeliveryPalletLabel(stocklocationid integer DEFAULT NULL)
 RETURNS SETOF dbo.usp_getstocklocation_deliverypalletlabel_row LANGUAGE sql STABLE AS $$
-    SELECT l.locationname, s.originatorclientname, s.salesorderno, s.salesordernotext, s.stocklocationid,
-           s.stocklocationname, s.stocklocationnotext, t.stocklocationtypename, c.clientname
+    SELECT l.locationname, coalesce(s.originatorclientname, oc.clientname), coalesce(s.salesorderno, o.salesorderno),
+           coalesce(s.salesordernotext, o.salesorderno::text), s.stocklocationid, s.stocklocationname, s.stocklocationnotext,
+           t.stocklocationtypename, c.clientname
     FROM dbo.stocklocation s LEFT JOIN dbo.stocklocationtype t ON t.stocklocationtypeid = s.stocklocationtypeid
-        LEFT JOIN dbo.location l ON l.locationid = s.locationid LEFT JOIN dbo.client c ON c.clientid = s.consignmentclientid
+        LEFT JOIN dbo.location l ON l.locationid = s.locationid LEFT JOIN dbo.salesorder o ON o.salesorderid = s.salesorderid
+        LEFT JOIN dbo.client c ON c.clientid = coalesce(s.consignmentclientid, o.consignmentclientid)
+        LEFT JOIN dbo.client oc ON oc.clientid = o.originatorclientid
     WHERE s.stocklocationid = $1
 $$;
 
