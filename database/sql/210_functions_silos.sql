@@ -4392,27 +4392,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ConveyorLane
-CREATE TYPE dbo."usp_getconveyorlane_row" AS ("conveyorlaneid" integer, "laneno" text, "iserror" boolean, "isotheroutput" boolean, "isotherowner" boolean, "isworkreqatcheckin" boolean, "isunknownowner" boolean, "isdisposal" boolean, "isforeignassetorunknown" boolean, "isquarantineorstorage" boolean, "istriagerefubishment" boolean, "isthn" boolean);
-CREATE FUNCTION dbo."usp_getconveyorlane"("conveyorlaneid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getconveyorlane_row" LANGUAGE sql STABLE AS $$
-    SELECT t."conveyorlaneid",
-           t."laneno",
-           t."iserror",
-           t."isotheroutput",
-           t."isotherowner",
-           t."isworkreqatcheckin",
-           t."isunknownowner",
-           t."isdisposal",
-           t."isforeignassetorunknown",
-           t."isquarantineorstorage",
-           t."istriagerefubishment",
-           t."isthn"
-    FROM dbo."conveyorlane" t
-    WHERE ($1 IS NULL OR t."conveyorlaneid" = $1)
-    ORDER BY t."conveyorlaneid"
-$$;
-
--- Silos/ConveyorLane
 CREATE FUNCTION dbo."usp_saveconveyorlane"(INOUT "conveyorlaneid" integer DEFAULT NULL, "iserror" boolean DEFAULT NULL, "isotheroutput" boolean DEFAULT NULL, "isotherowner" boolean DEFAULT NULL, "isworkreqatcheckin" boolean DEFAULT NULL, "isunknownowner" boolean DEFAULT NULL, "isdisposal" boolean DEFAULT NULL, "isforeignassetorunknown" boolean DEFAULT NULL, "isquarantineorstorage" boolean DEFAULT NULL, "istriagerefubishment" boolean DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column

@@ -34,6 +34,17 @@ INSERT INTO dbo."conveyorlane" ("conveyorlaneid", "laneno", "iserror", "isunknow
 ON CONFLICT ("conveyorlaneid") DO NOTHING;
 DO $$ BEGIN PERFORM setval(pg_get_serial_sequence('dbo."conveyorlane"', 'conveyorlaneid'), (SELECT max("conveyorlaneid") FROM dbo."conveyorlane")); END $$;
 
+-- A lane for its editor (ConveyorLane.Editor reads the lane number as a number).
+CREATE TYPE dbo."usp_getconveyorlane_row" AS ("conveyorlaneid" integer, "laneno" integer, "iserror" boolean, "isotheroutput" boolean, "isotherowner" boolean, "isworkreqatcheckin" boolean, "isunknownowner" boolean, "isdisposal" boolean, "isforeignassetorunknown" boolean, "isquarantineorstorage" boolean, "istriagerefubishment" boolean, "isthn" boolean);
+CREATE FUNCTION dbo."usp_getconveyorlane"("conveyorlaneid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconveyorlane_row" LANGUAGE sql STABLE AS $$
+    SELECT t."conveyorlaneid", t."laneno"::integer, t."iserror", t."isotheroutput", t."isotherowner", t."isworkreqatcheckin",
+           t."isunknownowner", t."isdisposal", t."isforeignassetorunknown", t."isquarantineorstorage", t."istriagerefubishment", t."isthn"
+    FROM dbo."conveyorlane" t
+    WHERE ($1 IS NULL OR t."conveyorlaneid" = $1)
+    ORDER BY t."conveyorlaneid"
+$$;
+
 -- The colours of the traffic lights the API Testing screen and the API call lists show (green, amber, red,
 -- blue, yellow), where the lookup rows have none yet.
 UPDATE dbo."trafficlight" AS t SET "backcolorhex" = v.b, "forecolorhex" = v.f

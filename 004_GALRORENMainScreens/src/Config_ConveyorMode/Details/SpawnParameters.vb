@@ -1,8 +1,8 @@
 Namespace Config_ConveyorMode.Details
 
 ''' <summary>
-''' The menu opens the settings with nothing to pass; a caller may name the settings row. Written
-''' after SalesOrderLine_WorkReq.Editor's spawn parameters.
+''' The settings row the screen shows. Written after SalesOrderLine_WorkReq.Editor's spawn
+''' parameters.
 ''' </summary>
 Public Class SpawnParameters
     Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
@@ -11,6 +11,15 @@ Public Class SpawnParameters
     Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
     Private _ConfigID As Integer? = Nothing
+
+    ''' <summary>
+    ''' The menu passes nothing: the screen then shows the program's own settings row.
+    ''' </summary>
+    Public Sub New()
+        Dim settings = GALROREN.Common.Helpers.APSV.DataLayer.Config_ConveyorMode.Get(Nothing, Nothing)
+        If settings.Success AndAlso settings.IsSingleRow Then _ConfigID = settings.GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.Config_ConveyorMode.Fields.CONFIGID)
+    End Sub
+
     Public Property ConfigID As Integer?
         Get
             Return _ConfigID

@@ -56,7 +56,7 @@ Public Class View
 
     ''' <summary>
     ''' One 29-pixel row per setting: a 220-pixel label, a 300-pixel control and, where the mode has
-    ''' one, the button that opens its work screen. Then Cancel and Save under a separator.
+    ''' one, the 160-pixel button that opens its work screen. Then Cancel and Save under a separator.
     ''' </summary>
     Private Function GetMainPanel() As Panel
 
@@ -84,7 +84,8 @@ Public Class View
         Dim row As New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 29}
         row.ViewCells.Add(New ViewCell With {.Control = label, .WidthSizeType = SizeType.Absolute, .Width = 220, .Padding = New Padding(0, 0, 0, 6)})
         row.ViewCells.Add(New ViewCell With {.Control = control, .WidthSizeType = SizeType.Absolute, .Width = 300, .Padding = New Padding(0, 0, 10, 6)})
-        row.ViewCells.Add(New ViewCell With {.Control = button, .WidthSizeType = SizeType.Percent, .Width = 100, .Padding = New Padding(0, 0, 0, 6)})
+        row.ViewCells.Add(New ViewCell With {.Control = button, .WidthSizeType = SizeType.Absolute, .Width = 160, .Padding = New Padding(0, 0, 0, 6)})
+        row.ViewCells.Add(New ViewCell())
         column.AddViewRow(row)
     End Sub
 
