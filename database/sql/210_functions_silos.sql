@@ -1240,19 +1240,6 @@ RETURNS SETOF dbo."usp_getassetprecheckinitem_fulllist_row" LANGUAGE sql STABLE 
     ORDER BY t."assetprecheckinitemid"
 $$;
 
--- Silos/AssetPreCheckInItem_List
-CREATE TYPE dbo."usp_getassetprecheckinitem_list_row" AS ("assetprecheckinid" integer, "assetprecheckinitemid" integer, "assetserialno" text, "workreqatcheckinynanswer" text, "consignmentclientid" integer);
-CREATE FUNCTION dbo."usp_getassetprecheckinitem_list"("consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetprecheckinitem_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetprecheckinid",
-           t."assetprecheckinitemid",
-           t."assetserialno",
-           t."workreqatcheckinynanswer",
-           t."consignmentclientid"
-    FROM dbo."assetprecheckinitem" t
-    ORDER BY t."assetprecheckinitemid"
-$$;
-
 -- Silos/AssetPreCheckInItem_Search
 CREATE TYPE dbo."usp_getassetprecheckinitem_search_row" AS ("assetserialno" text, "consignmentclientid" integer, "hasunusedprecheckinitem" boolean, "parentassetinstanceid" integer, "returnreasonid" integer, "returnreasonname" text, "workreqatcheckinynanswerisyes" boolean);
 CREATE FUNCTION dbo."usp_getassetprecheckinitem_search"("assetserialno" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "parentassetinstanceid" integer DEFAULT NULL)
@@ -1777,6 +1764,13 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- CalcStockLocation
 -- ----------------------------------------------------------------------------------------------------
+
+-- Silos/CalcStockLocation_StockAnalysis
+CREATE FUNCTION dbo."usp_getcalcstocklocation_stockanalysis"("consignmentclientid" integer DEFAULT NULL, "hasmixedstatus" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isalldestructionapproved" boolean DEFAULT NULL, "isalldispatchapproved" boolean DEFAULT NULL, "hasasset" boolean DEFAULT NULL)
+RETURNS SETOF dbo."calcstocklocation" LANGUAGE sql STABLE AS $$
+    SELECT t.* FROM dbo."calcstocklocation" t
+    ORDER BY t."calcstocklocationid"
+$$;
 
 -- Silos/CalcStockLocation_StockAnalysisRefresh
 CREATE FUNCTION dbo."usp_processcalcstocklocation_stockanalysisrefresh"()

@@ -33,8 +33,8 @@ RETURNS text LANGUAGE sql STABLE AS $$
     SELECT CASE
         WHEN l.checkedindate IS NULL OR l.destroyeddate IS NOT NULL OR l.dispatcheddate IS NOT NULL OR coalesce(l.isdestroyed, false)
             THEN NULL
-        WHEN NOT (l.assetmatchtypeid IN (4, 10) OR coalesce(l.isforeignasset, false)
-                  OR dbo.ForeignAsset_OwnerClientID(l) <> l.consignmentclientid) THEN NULL
+        WHEN NOT (coalesce(l.assetmatchtypeid IN (4, 10), false) OR coalesce(l.isforeignasset, false)
+                  OR coalesce(dbo.ForeignAsset_OwnerClientID(l) <> l.consignmentclientid, false)) THEN NULL
         WHEN l.assetmatchtypeid = 10 OR coalesce(l.foreignassetstatusid, 1) >= 5 THEN 'C'
         ELSE 'P' END
 $$;

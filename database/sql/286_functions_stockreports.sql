@@ -1,6 +1,5 @@
--- Uncaged assets, asset storage, warehouse stock locations and stock analysis (screens
--- Asset_MissingStockLocationID.List, AssetStorage_Report.Details, StockLocation_Summary.Details,
--- StockLocation_StockAnalysis.List), written by hand, with the seed rows of issue 17. A consignment order
+-- Uncaged assets, asset storage and warehouse stock locations (screens
+-- Asset_MissingStockLocationID.List, AssetStorage_Report.Details, StockLocation_Summary.Details), written by hand, with the seed rows of issue 17. A consignment order
 -- line is in stock from its check-in until it is dispatched or destroyed; it stands in the stock cage its line
 -- or asset names (by id, else by the cage name given at check-in or move); a cage stands in a handling unit
 -- or a warehouse stock location (ParentStockLocationID). 210_functions_silos.sql leaves these procedures to
@@ -177,44 +176,4 @@ RETURNS SETOF dbo."usp_getstocklocation_itemlist_row" LANGUAGE sql STABLE AS $$
             AND ($3 IS NULL OR c.stocklocationtypeid = $3) AND ($5 IS NULL OR p.locationid = $5)) v
     WHERE (NOT coalesce($1, false) OR v.assets > 0) AND (NOT coalesce($4, false) OR v.assets = 0)
     ORDER BY v.parentid, v.stocklocationname
-$$;
-
--- Stock analysis: each stock cage and handling unit with its in-stock lines, the share of them approved for
--- destruction or dispatch or processed, and whether their statuses are mixed.
-CREATE TYPE dbo."usp_getcalcstocklocation_stockanalysis_row" AS ("assetcount" integer, "calcstocklocationstockanalysisid" integer, "consignmentclientid" integer, "consignmentclientname" text, "destructionapprovedpercent" numeric(5,2), "dispatchapprovedpercent" numeric(5,2), "hasmixedstatus" boolean, "isonopenstocktake" boolean, "locationid" integer, "locationname" text, "otherstatuspercent" numeric(5,2), "parentstocklocationstocklocationid" integer, "parentstocklocationstocklocationname" text, "processingcompletepercent" numeric(5,2), "stocklocationid" integer, "stocklocationname" text, "assetstatusname" text, "isnotonopenstocktake" boolean, "ishandlingunit" boolean, "isstockcage" boolean, "assettypeid" integer, "assettypename" text, "compositelastprocesseddate" date, "isalldestructionapproved" boolean, "isalldispatchapproved" boolean, "lastopenstocktakeid" integer, "lastopenstocktakeref" text, "hasasset" boolean);
-CREATE FUNCTION dbo.usp_GetCalcStockLocation_StockAnalysis(ConsignmentClientID integer DEFAULT NULL, HasMixedStatus boolean DEFAULT NULL,
-        LocationID integer DEFAULT NULL, ParentStockLocationStockLocationID integer DEFAULT NULL, StockLocationName text DEFAULT NULL,
-        AssetTypeID integer DEFAULT NULL, IsAllDestructionApproved boolean DEFAULT NULL, IsAllDispatchApproved boolean DEFAULT NULL,
-        HasAsset boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getcalcstocklocation_stockanalysis_row" LANGUAGE sql STABLE AS $$
-    WITH RECURSIVE tree(rootid, id) AS (
-        SELECT s.stocklocationid, s.stocklocationid FROM dbo.stocklocation s WHERE s.stocklocationtypeid IN (3, 7)
-        UNION SELECT tree.rootid, c.stocklocationid FROM dbo.stocklocation c JOIN tree ON c.parentstocklocationid = tree.id),
-    lines AS (SELECT tree.rootid, l.* FROM tree JOIN dbo.salesorderline l ON dbo.StockReport_CageID(l) = tree.id WHERE dbo.StockReport_IsInStock(l)),
-    agg AS (SELECT s.stocklocationid, dbo.StockReport_Name(s) AS stocklocationname, s.stocklocationtypeid, s.locationid, s.parentstocklocationid,
-                   count(l.salesorderlineid)::int AS n,
-                   count(*) FILTER (WHERE coalesce(l.isdestructionapproved, false))::int AS destr,
-                   count(*) FILTER (WHERE coalesce(l.isdispatchapproved, false))::int AS disp,
-                   count(*) FILTER (WHERE l.processeddate IS NOT NULL)::int AS done,
-                   count(DISTINCT l.assetstatusid)::int AS statuses, min(l.assetstatusid) AS assetstatusid,
-                   min(l.consignmentclientid) AS clientid, min(l.assettypeid) AS assettypeid, max(coalesce(l.processeddate, l.checkedindate)) AS lastdate
-            FROM dbo.stocklocation s LEFT JOIN lines l ON l.rootid = s.stocklocationid
-            WHERE s.stocklocationtypeid IN (3, 7)
-            GROUP BY s.stocklocationid)
-    SELECT a.n, a.stocklocationid, a.clientid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = a.clientid),
-           round(100.0 * a.destr / nullif(a.n, 0), 2), round(100.0 * a.disp / nullif(a.n, 0), 2), a.statuses > 1, false, a.locationid,
-           (SELECT x.locationname FROM dbo.location x WHERE x.locationid = a.locationid),
-           round(100.0 * greatest(a.n - a.destr - a.disp - a.done, 0) / nullif(a.n, 0), 2), a.parentstocklocationid,
-           (SELECT dbo.StockReport_Name(p) FROM dbo.stocklocation p WHERE p.stocklocationid = a.parentstocklocationid),
-           round(100.0 * a.done / nullif(a.n, 0), 2), a.stocklocationid, a.stocklocationname,
-           CASE WHEN a.statuses > 1 THEN 'Mixed' ELSE (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = a.assetstatusid) END,
-           true, a.stocklocationtypeid = 7, a.stocklocationtypeid = 3, a.assettypeid,
-           (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = a.assettypeid), a.lastdate,
-           a.n > 0 AND a.destr = a.n, a.n > 0 AND a.disp = a.n, NULL::integer, NULL::text, a.n > 0
-    FROM agg a
-    WHERE ($1 IS NULL OR a.clientid = $1) AND (NOT coalesce($2, false) OR a.statuses > 1) AND ($3 IS NULL OR a.locationid = $3)
-      AND ($4 IS NULL OR a.parentstocklocationid = $4) AND ($5 IS NULL OR upper(a.stocklocationname) = upper(btrim($5)))
-      AND ($6 IS NULL OR a.assettypeid = $6) AND (NOT coalesce($7, false) OR (a.n > 0 AND a.destr = a.n))
-      AND (NOT coalesce($8, false) OR (a.n > 0 AND a.disp = a.n)) AND (NOT coalesce($9, false) OR a.n > 0)
-    ORDER BY a.stocklocationname
 $$;
