@@ -1,0 +1,157 @@
+' Foreign assets and quarantine (issue 16) through the Silos their screens call, against the program's own
+' database (DatabaseFixture): the action file import as ExcelImport_ForeignAssetAction.Editor and
+' ForeignAssetActionImport.Details run it, shown on Foreign Assets (Pending); a quarantine transfer order.
+Imports System.IO
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.Helpers.FileImportHelper
+Imports GALROREN.Common.Helpers.FileImportHelper.Model
+Imports Microsoft.Data.SqlClient
+Imports OfficeOpenXml
+Imports Xunit
+
+''' <summary>Rows the screen tests start from, made in plain SQL; the steps under test go through the Silos.</summary>
+Friend Module ScreenTestData
+
+  Friend Function RunSql(db As DatabaseFixture, sql As String, ParamArray values() As Object) As Object
+    Using conn As New SqlConnection($"Data Source=127.0.0.1,{db.Port};Initial Catalog={DatabaseFixture.Database};User ID={DatabaseFixture.UserName};Password={DatabaseFixture.Password};Encrypt=False"),
+          cmd As New SqlCommand(sql, conn)
+      conn.Open()
+      For i = 0 To values.Length - 1
+        cmd.Parameters.AddWithValue($"@p{i}", values(i))
+      Next
+      Return cmd.ExecuteScalar()
+    End Using
+  End Function
+
+  Friend Function OpenDal(db As DatabaseFixture) As AppDBService
+    Dim dal = db.NewDataLayer()
+    Assert.True(dal.OpenConn($"127.0.0.1,{db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
+    Return dal
+  End Function
+
+  ''' <summary>A new client; its name carries a fresh suffix.</summary>
+  Friend Function NewClient(db As DatabaseFixture, name As String) As Integer
+    Return CInt(RunSql(db, "INSERT INTO dbo.Client (ClientName) VALUES (@p0) RETURNING ClientID", name & " " & Guid.NewGuid().ToString("N").Substring(0, 6)))
+  End Function
+
+  ''' <summary>Checks the serial numbers in (the check-in screen's procedure) on a new order of the client at the location.</summary>
+  Friend Function CheckInOrder(db As DatabaseFixture, dal As AppDBService, clientId As Integer, locationId As Integer?, cage As String, ParamArray serials() As String) As Integer
+    Dim orderId = CInt(RunSql(db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo, LocationID) VALUES (@p0, @p0, nullif(@p1, 0)) RETURNING SalesOrderID", clientId, If(locationId, 0)))
+    For Each serial In serials
+      Dim r = dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=orderId, AssetSerialNo:=serial, StockCageStockLocationName:=cage)
+      Assert.True(r.Success, r.ErrorMessage)
+    Next
+    Return orderId
+  End Function
+
+End Module
+
+<Collection("database")>
+Public Class ForeignAssetTests
+
+  Private ReadOnly _db As DatabaseFixture
+
+  Public Sub New(db As DatabaseFixture)
+    _db = db
+  End Sub
+
+  ''' <summary>
+  ''' Assets of another owner checked in for a client are its pending foreign assets. An action file is read,
+  ''' stamped and bulk-copied as the editor does; a serial that is no pending foreign asset is invalid and blocks
+  ''' the commit until discarded; the commit puts the action text on the asset, whose decision is then in progress.
+  ''' </summary>
+  <Fact>
+  Public Sub ActionFileImportCommitsTheValidRowsOntoThePendingForeignAssets()
+    Dim dal = OpenDal(_db)
+    Dim client = NewClient(_db, "Consignor")
+    Dim owner = NewClient(_db, "Owner")
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim orderId = CheckInOrder(_db, dal, client, Nothing, Nothing, "FA1-" & tag, "FA2-" & tag, "OWN-" & tag)
+    RunSql(_db, "UPDATE dbo.Asset SET OwnerClientID = @p0 WHERE AssetSerialNo LIKE 'FA%-' || @p1", owner, tag)
+
+    Dim summary = dal.SalesOrderLine_ForeignAssetPendingSummaryList.Get(client)
+    Assert.True(summary.Success AndAlso summary.IsSingleRow, summary.ExtendedErrorMessage)
+    Assert.Equal(2, summary.Data.Rows(0).Field(Of Integer)(Silos.SalesOrderLine_ForeignAssetPendingSummaryList.Fields.FOREIGNASSETPENDINGCOUNT))
+
+    Dim workbook = Path.Combine(Path.GetTempPath(), $"actions-{tag}.xlsx")
+    Using package As New ExcelPackage(New FileInfo(workbook))
+      Dim sheet = package.Workbook.Worksheets.Add("Actions")
+      Dim rows = {({"Serial No", "Action Text"}), ({"FA1-" & tag, "Return to owner"}), ({"OWN-" & tag, "Not foreign"})}
+      For r = 0 To rows.Length - 1
+        For c = 0 To 1
+          sheet.Cells(r + 1, c + 1).Value = rows(r)(c)
+        Next
+      Next
+      package.Save()
+    End Using
+    Dim model As New ImportFileModel(workbook, headerRowNo:=1)
+    model.AddColumn("RowNo", Nothing, GetType(Int32))
+    model.AddColumn("AssetSerialNo", "Serial No", GetType(String), 25)
+    model.AddColumn("ActionText", "Action Text", GetType(String))
+    model.AddColumn("IsValid", Nothing, GetType(Boolean))
+    model.AddColumn("ErrorMessage", Nothing, GetType(String))
+    Dim helper As New ExcelImportHelper(model)
+    Dim read = helper.Import(Function(n, row) New SaveRowResult(Nothing, True))
+    Assert.True(read.IsSuccess, read.ErrorMessage)
+    helper.ImportData.Columns.Add("ConsignmentClientID", GetType(Int32))
+    For Each row As DataRow In helper.ImportData.Rows
+      row.SetField("ConsignmentClientID", client)
+    Next
+    Dim copied = helper.SQLBulkCopy("ForeignAssetActionImport")
+    Assert.True(copied.IsSuccess, copied.ErrorMessage)
+    Assert.True(dal.ForeignAssetActionImport_Validate.Execute(client).Success)
+
+    Dim valid = dal.ForeignAssetAction_ValidImport.Get(client)
+    Dim invalid = dal.ForeignAssetAction_InvalidImport.Get(client)
+    Assert.Equal({"FA1-" & tag}, valid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.ForeignAssetAction_ValidImport.Fields.ASSETSERIALNO)))
+    Assert.Equal("OWN-" & tag, invalid.Data.Rows.Cast(Of DataRow)().Single().Field(Of String)(Silos.ForeignAssetAction_InvalidImport.Fields.ASSETSERIALNO))
+    Assert.Contains("not a pending foreign asset", invalid.Data.Rows(0).Field(Of String)(Silos.ForeignAssetAction_InvalidImport.Fields.ERRORMESSAGE))
+
+    Dim refused = dal.ForeignAssetAction_Commit.Execute(client)
+    Assert.False(refused.Success)
+    Assert.True(dal.ForeignAssetActionImport_DeleteInvalid.Execute(client).Success)
+    Dim committed = dal.ForeignAssetAction_Commit.Execute(client)
+    Assert.True(committed.Success, committed.ErrorMessage)
+    Assert.Equal("Return to owner/4", RunSql(_db, "SELECT ForeignAssetActionText || '/' || ForeignAssetStatusID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", "FA1-" & tag))
+    Assert.Equal(0L, RunSql(_db, "SELECT count(*) FROM dbo.ForeignAssetActionImport WHERE ""ConsignmentClientID"" = @p0", client))
+
+    dal.ExpireAllCache()
+    Threading.Thread.Sleep(1)
+    summary = dal.SalesOrderLine_ForeignAssetPendingSummaryList.Get(client)
+    Assert.Equal(1, summary.Data.Rows(0).Field(Of Integer)(Silos.SalesOrderLine_ForeignAssetPendingSummaryList.Fields.CONSIGNMENTDECISIONINPROGRESSCOUNT))
+    File.Delete(workbook)
+  End Sub
+
+  ''' <summary>
+  ''' Quarantine Req: a line whose suggested contract is a quarantine one is counted to add; a Quarantine Transfer
+  ''' (Add) order of the client takes it as a transfer line to that contract, and the list shows it pending on that order.
+  ''' </summary>
+  <Fact>
+  Public Sub QuarantineTransferOrderTakesTheLinesToQuarantine()
+    Dim dal = OpenDal(_db)
+    Dim client = NewClient(_db, "Quarantined")
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    CheckInOrder(_db, dal, client, Nothing, Nothing, "Q-" & tag)
+    Dim normal = CInt(RunSql(_db, "INSERT INTO dbo.ServiceContract (ServiceContractName, ClientID, IsQuarantine) VALUES ('Normal', @p0, false) RETURNING ServiceContractID", client))
+    Dim quarantine = CInt(RunSql(_db, "INSERT INTO dbo.ServiceContract (ServiceContractName, ClientID, IsQuarantine) VALUES ('Quarantine', @p0, true) RETURNING ServiceContractID", client))
+    RunSql(_db, "UPDATE dbo.SalesOrderLine SET ServiceContractID = @p0, SuggestedServiceContractID = @p1 WHERE AssetSerialNo = @p2", normal, quarantine, "Q-" & tag)
+
+    Dim list = dal.SalesOrderLine_QuarantineList.Get(client)
+    Assert.True(list.Success AndAlso list.IsSingleRow, list.ExtendedErrorMessage)
+    Assert.Equal(1, list.Data.Rows(0).Field(Of Integer)(Silos.SalesOrderLine_QuarantineList.Fields.QUARANTINEADDCOUNT))
+
+    ' As the list's "Add Quarantine Transfer (Add) Order" does outside the EXC instance.
+    Dim saved = dal.SalesOrder.Save(client, Nothing, Nothing, False, Nothing, Nothing, Nothing, False, Nothing, Nothing, CInt(Constants.Enums.SalesOrderType.QuarantineTransferAdd), Nothing, Nothing, Nothing, Nothing, 1)
+    Assert.True(saved.Success, saved.ErrorMessage)
+    Dim transfer = dal.SalesOrderTransferLine_ServiceContractID.Execute(CInt(saved.ReturnValue))
+    Assert.True(transfer.Success, transfer.ErrorMessage)
+    Assert.Equal(quarantine, RunSql(_db, "SELECT ServiceContractID FROM dbo.SalesOrderTransferLine WHERE SalesOrderID = @p0", CInt(saved.ReturnValue)))
+
+    dal.ExpireAllCache()
+    Threading.Thread.Sleep(1)
+    list = dal.SalesOrderLine_QuarantineList.Get(client)
+    Assert.Equal(1, list.Data.Rows(0).Field(Of Integer)(Silos.SalesOrderLine_QuarantineList.Fields.QUARANTINEADDPENDINGTRANSFERCOUNT))
+    Assert.Equal(CInt(saved.ReturnValue), list.Data.Rows(0).Field(Of Integer?)(Silos.SalesOrderLine_QuarantineList.Fields.QUARANTINEADDSALESORDERID))
+  End Sub
+
+End Class

@@ -1,0 +1,58 @@
+' Uncaged assets, the warehouse stock location summary and the asset storage report (issue 17) through the
+' Silos their screens call, against the program's own database (DatabaseFixture).
+Imports GALROREN.Common.DAL
+Imports Xunit
+
+<Collection("database")>
+Public Class StockScreensTests
+
+  Private ReadOnly _db As DatabaseFixture
+
+  Public Sub New(db As DatabaseFixture)
+    _db = db
+  End Sub
+
+  ''' <summary>
+  ''' An asset checked in without a cage is on Uncaged Assets; moved into a cage of a warehouse stock location
+  ''' (the uncaged list's move dialog's procedure) it leaves the list, and the stock location's summary counts it
+  ''' with the one checked in there; both are on the asset storage report, for the days they were in stock.
+  ''' </summary>
+  <Fact>
+  Public Sub UncagedAssetLeavesTheListOnceCagedAndTheStockReportsCountIt()
+    Dim dal = OpenDal(_db)
+    Dim locationId = CInt(RunSql(_db, "INSERT INTO dbo.Location (LocationName) VALUES ('Store ' || @p0) RETURNING LocationID", Guid.NewGuid().ToString("N").Substring(0, 6)))
+    Dim place = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, @p0, 'Rack', true) RETURNING StockLocationID", locationId))
+    Dim cage = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, ParentStockLocationID, IsActive) VALUES (3, @p0, @p1, true) RETURNING StockLocationID", locationId, place))
+    RunSql(_db, "UPDATE dbo.StockLocation SET StockLocationNoText = 'C' || StockLocationID WHERE StockLocationID = @p0", cage)
+    Dim client = NewClient(_db, "Stock client")
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    CheckInOrder(_db, dal, client, locationId, "C" & cage, "CAGED-" & tag)
+    CheckInOrder(_db, dal, client, locationId, Nothing, "LOOSE-" & tag)
+
+    Dim uncaged = dal.Asset_MissingStockLocationID.Get(ConsignmentClientID:=client, LastProcessedDateFrom:=Date.Today.AddDays(-1), LastProcessedDateTo:=Date.Today)
+    Assert.True(uncaged.Success, uncaged.ExtendedErrorMessage)
+    Assert.Equal({"LOOSE-" & tag}, uncaged.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.Asset_MissingStockLocationID.Fields.ASSETSERIALNO)))
+    Dim summary = dal.StockLocation_Summary.Get(locationId)
+    Assert.Equal(1, summary.Data.Rows.Cast(Of DataRow)().Single().Field(Of Integer)(Silos.StockLocation_Summary.Fields.ASSETCOUNT))
+
+    Dim lineId = uncaged.Data.Rows(0).Field(Of Integer)(Silos.Asset_MissingStockLocationID.Fields.SALESORDERLINEID)
+    Dim moved = dal.SalesOrderLine_StockLayerStockLocationID.Execute(lineId, "C" & cage, "1")
+    Assert.True(moved.Success, moved.ErrorMessage)
+
+    dal.ExpireAllCache()
+    Threading.Thread.Sleep(1)
+    uncaged = dal.Asset_MissingStockLocationID.Get(ConsignmentClientID:=client, LastProcessedDateFrom:=Date.Today.AddDays(-1), LastProcessedDateTo:=Date.Today)
+    Assert.Equal(0, uncaged.Data.Rows.Count)
+    summary = dal.StockLocation_Summary.Get(locationId)
+    Assert.Equal(2, summary.Data.Rows(0).Field(Of Integer)(Silos.StockLocation_Summary.Fields.ASSETCOUNT))
+    Assert.True(summary.Data.Rows(0).Field(Of Boolean)(Silos.StockLocation_Summary.Fields.HASASSET))
+
+    Dim storage = dal.AssetStorage_SummaryList.Get(Date.Today.AddDays(-7), Date.Today, Nothing, Nothing, client)
+    Assert.True(storage.Success, storage.ExtendedErrorMessage)
+    Dim cageRow = storage.Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(2, cageRow.Field(Of Integer)(Silos.AssetStorage_SummaryList.Fields.TOTALASSETCOUNT))
+    Assert.Equal(2, cageRow.Field(Of Integer)(Silos.AssetStorage_SummaryList.Fields.TOTALSTORAGEDAYCOUNT))
+    Assert.Equal(cage, cageRow.Field(Of Integer?)(Silos.AssetStorage_SummaryList.Fields.STOCKCAGESTOCKLOCATIONID))
+  End Sub
+
+End Class
