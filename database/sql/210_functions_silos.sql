@@ -13582,14 +13582,6 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_dispatchpalletlist_row" LANGUAG
     ORDER BY t."stocktakestocklocationid"
 $$;
 
--- Silos/StocktakeStockLocation_HandlingUnit
-CREATE FUNCTION dbo."usp_processstocktakestocklocation_handlingunit"("handlingunitstocklocationid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktakeStockLocation_HandlingUnit', NULL, '@HandlingUnitStockLocationID=' || coalesce($1::text, 'NULL') || ', ' || '@StocktakeID=' || coalesce($2::text, 'NULL'));
-END $$;
-
 -- Silos/StocktakeStockLocation_SimpleList
 CREATE TYPE dbo."usp_getstocktakestocklocation_simplelist_row" AS ("stocklocationname" text, "stocktakestocklocationid" integer, "iscomplete" boolean, "stocktakeid" integer, "isinternal" boolean, "isnotcompleteorcancelled" boolean, "isstockcageassetwithresort" boolean);
 CREATE FUNCTION dbo."usp_getstocktakestocklocation_simplelist"("stocktakestocklocationid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isnotcompleteorcancelled" boolean DEFAULT NULL, "isstockcageassetwithresort" boolean DEFAULT NULL)
