@@ -998,19 +998,6 @@ RETURNS SETOF dbo."usp_getassetprecheckinitem_fulllist_row" LANGUAGE sql STABLE 
     ORDER BY t."assetprecheckinitemid"
 $$;
 
--- Silos/AssetPreCheckInItem_List
-CREATE TYPE dbo."usp_getassetprecheckinitem_list_row" AS ("assetprecheckinid" integer, "assetprecheckinitemid" integer, "assetserialno" text, "workreqatcheckinynanswer" text, "consignmentclientid" integer);
-CREATE FUNCTION dbo."usp_getassetprecheckinitem_list"("consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetprecheckinitem_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetprecheckinid",
-           t."assetprecheckinitemid",
-           t."assetserialno",
-           t."workreqatcheckinynanswer",
-           t."consignmentclientid"
-    FROM dbo."assetprecheckinitem" t
-    ORDER BY t."assetprecheckinitemid"
-$$;
-
 -- Silos/AssetPreCheckInItem_Search
 CREATE TYPE dbo."usp_getassetprecheckinitem_search_row" AS ("assetserialno" text, "consignmentclientid" integer, "hasunusedprecheckinitem" boolean, "parentassetinstanceid" integer, "returnreasonid" integer, "returnreasonname" text, "workreqatcheckinynanswerisyes" boolean);
 CREATE FUNCTION dbo."usp_getassetprecheckinitem_search"("assetserialno" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "parentassetinstanceid" integer DEFAULT NULL)
@@ -1466,6 +1453,13 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- CalcStockLocation
 -- ----------------------------------------------------------------------------------------------------
+
+-- Silos/CalcStockLocation_StockAnalysis
+CREATE FUNCTION dbo."usp_getcalcstocklocation_stockanalysis"("consignmentclientid" integer DEFAULT NULL, "hasmixedstatus" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isalldestructionapproved" boolean DEFAULT NULL, "isalldispatchapproved" boolean DEFAULT NULL, "hasasset" boolean DEFAULT NULL)
+RETURNS SETOF dbo."calcstocklocation" LANGUAGE sql STABLE AS $$
+    SELECT t.* FROM dbo."calcstocklocation" t
+    ORDER BY t."calcstocklocationid"
+$$;
 
 -- Silos/CalcStockLocation_StockAnalysisRefresh
 CREATE FUNCTION dbo."usp_processcalcstocklocation_stockanalysisrefresh"()
@@ -10274,14 +10268,6 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_dispatchpalletlist_row" LANGUAG
       AND ($2 IS NULL OR t."stocktakeid" = $2)
     ORDER BY t."stocktakestocklocationid"
 $$;
-
--- Silos/StocktakeStockLocation_HandlingUnit
-CREATE FUNCTION dbo."usp_processstocktakestocklocation_handlingunit"("handlingunitstocklocationid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStocktakeStockLocation_HandlingUnit', NULL, '@HandlingUnitStockLocationID=' || coalesce($1::text, 'NULL') || ', ' || '@StocktakeID=' || coalesce($2::text, 'NULL'));
-END $$;
 
 -- Silos/StocktakeStockLocation_SimpleList
 CREATE TYPE dbo."usp_getstocktakestocklocation_simplelist_row" AS ("stocklocationname" text, "stocktakestocklocationid" integer, "iscomplete" boolean, "stocktakeid" integer, "isinternal" boolean, "isnotcompleteorcancelled" boolean, "isstockcageassetwithresort" boolean);
