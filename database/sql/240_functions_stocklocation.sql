@@ -235,15 +235,19 @@ BEGIN
     v_location := coalesce(v_parent.locationid, $4, v_item.locationid);
     INSERT INTO dbo.stocklocationmovement (itemstocklocationid, movementtypeid, fromstocklocationstocklocationid, fromlocationid,
             tostocklocationstocklocationid, tolocationid, isstockcage, ishandlingunit, isdeliverypallet, isdispatchpallet,
-            itemstocklocationtypeid, picklistid, haspicklistid, addeddatetime, addeddate)
+            itemstocklocationtypeid, picklistid, haspicklistid, picklistref, addeddatetime, addeddate)
     VALUES (v_item.stocklocationid, 2, v_item.parentstocklocationid, v_item.locationid, v_parent.stocklocationid, v_location,
             v_item.stocklocationtypeid = 3, v_item.stocklocationtypeid = 7, v_item.stocklocationtypeid = 2,
             v_item.stocklocationtypeid = 8, v_item.stocklocationtypeid, $5, CASE WHEN $5 IS NOT NULL THEN 1 ELSE 0 END,
-            localtimestamp, current_date);
+            (SELECT p.picklistref FROM dbo.picklist p WHERE p.picklistid = $5), localtimestamp, current_date);
     UPDATE dbo.stocklocation s SET parentstocklocationid = v_parent.stocklocationid, parentstocklocationname = v_parent.stocklocationname,
         locationid = v_location, handlingunitstocklocationid = CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
-        isparenthandlingunit = coalesce(v_parent.stocklocationtypeid = 7, false)
+        isparenthandlingunit = coalesce(v_parent.stocklocationtypeid = 7, false),
+        stocklocationstocklocationid = CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.parentstocklocationid ELSE v_parent.stocklocationid END
     WHERE s.stocklocationid = v_item.stocklocationid;
+    -- cages in a handling unit stand in the handling unit's place
+    UPDATE dbo.stocklocation s SET stocklocationstocklocationid = v_parent.stocklocationid
+    WHERE v_item.stocklocationtypeid = 7 AND s.parentstocklocationid = v_item.stocklocationid;
     -- what stands in the item (layers, cages of a handling unit, their assets) moves with it
     UPDATE dbo.stocklocation s SET locationid = v_location
     WHERE s.parentstocklocationid = v_item.stocklocationid OR s.parentstocklocationid IN
@@ -495,8 +499,8 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcage_row" LANGUAGE sql STABLE AS $$
            t."consignmentclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."isinternal",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           dbo.stocklocation_fullname(t."handlingunitstocklocationid"),
+           dbo.stocklocation_fullname(t."stocklocationstocklocationid"),
            t."stockcageassetmodelid",
            t."stockcageassetstatusid",
            t."stockcagefailurecategoryid",
@@ -579,8 +583,8 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE A
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
            t."consignmentclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           dbo.stocklocation_fullname(t."handlingunitstocklocationid"),
+           dbo.stocklocation_fullname(t."stocklocationstocklocationid"),
            t."stocklocationstocklocationid",
            (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
            t."trafficlightid",
