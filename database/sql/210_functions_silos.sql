@@ -12196,37 +12196,6 @@ RETURNS SETOF dbo."usp_getstocklocation_suggestedstockcagebyassetid_row" LANGUAG
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_SuggestedStockCageCheckIn
-CREATE TYPE dbo."usp_getstocklocation_suggestedstockcagecheckin_row" AS ("assetmatchtypeid" integer, "assetmodelid" integer, "assettypeid" integer, "consignmentclientid" integer, "hascheckinphoto" boolean, "layercount" integer, "locationid" integer, "parentstocklocationfullname" text, "salesorderid" integer, "servicecontractid" integer, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "compositeownerclientid" integer, "returnreasonid" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_suggestedstockcagecheckin"("assetmatchtypeid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "hascheckinphoto" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_suggestedstockcagecheckin_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmatchtypeid",
-           t."assetmodelid",
-           t."assettypeid",
-           t."consignmentclientid",
-           t."hascheckinphoto",
-           t."layercount",
-           t."locationid",
-           t."parentstocklocationfullname",
-           t."salesorderid",
-           t."servicecontractid",
-           t."stockcagestocklocationid",
-           t."stockcagestocklocationname",
-           t."compositeownerclientid",
-           t."returnreasonid"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."assetmatchtypeid" = $1)
-      AND ($2 IS NULL OR t."assetmodelid" = $2)
-      AND ($3 IS NULL OR t."assettypeid" = $3)
-      AND ($4 IS NULL OR t."consignmentclientid" = $4)
-      AND (NOT coalesce($5, false) OR t."hascheckinphoto")
-      AND ($6 IS NULL OR t."locationid" = $6)
-      AND ($7 IS NULL OR t."salesorderid" = $7)
-      AND ($8 IS NULL OR t."servicecontractid" = $8)
-      AND ($10 IS NULL OR t."returnreasonid" = $10)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_Summary
 CREATE TYPE dbo."usp_getstocklocation_summary_row" AS ("assetcount" integer, "deliverypalletcount" integer, "dispatchpalletcount" integer, "handlingunitcount" integer, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "hasasset" boolean, "hasnoasset" boolean, "stockcagenohandlingunitcount" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_summary"("locationid" integer DEFAULT NULL, "hasasset" boolean DEFAULT NULL, "hasnoasset" boolean DEFAULT NULL)

@@ -648,3 +648,26 @@ RETURNS SETOF dbo."usp_getstocklocation_stocktakesearch_row" LANGUAGE sql STABLE
     WHERE ($2 IS NULL OR upper(t."stocklocationname") = upper(btrim($2)))
     ORDER BY t."stocklocationid"
 $$;
+
+-- Check-in's suggested cage: the newest open cage made for assets of exactly these attributes (in that
+-- warehouse), which GenerateStockCage makes when there is none.
+CREATE TYPE dbo.usp_getstocklocation_suggestedstockcagecheckin_row AS (assetmatchtypeid integer, assetmodelid integer, assettypeid integer,
+    consignmentclientid integer, hascheckinphoto boolean, layercount integer, locationid integer, parentstocklocationfullname text,
+    salesorderid integer, servicecontractid integer, stockcagestocklocationid integer, stockcagestocklocationname text,
+    compositeownerclientid integer, returnreasonid integer);
+CREATE FUNCTION dbo.usp_GetStockLocation_SuggestedStockCageCheckIn(assetmatchtypeid integer DEFAULT NULL, assetmodelid integer DEFAULT NULL,
+        assettypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL, hascheckinphoto boolean DEFAULT NULL,
+        locationid integer DEFAULT NULL, salesorderid integer DEFAULT NULL, servicecontractid integer DEFAULT NULL,
+        compositeownerclientid integer DEFAULT NULL, returnreasonid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getstocklocation_suggestedstockcagecheckin_row LANGUAGE sql STABLE AS $$
+    SELECT t.assetmatchtypeid, t.assetmodelid, t.assettypeid, t.consignmentclientid, t.hascheckinphoto, t.layercount, t.locationid,
+           dbo.stocklocation_fullname(t.parentstocklocationid), t.salesorderid, t.servicecontractid, t.stocklocationid, t.stocklocationname,
+           t.ownerclientid, t.returnreasonid
+    FROM dbo.stocklocation t
+    WHERE t.stocklocationtypeid = 3 AND t.isactive AND NOT t.iscomplete AND NOT t.isclosed AND NOT t.isinternal
+      AND t.assetmatchtypeid IS NOT DISTINCT FROM $1 AND t.assetmodelid IS NOT DISTINCT FROM $2 AND t.assettypeid IS NOT DISTINCT FROM $3
+      AND t.consignmentclientid IS NOT DISTINCT FROM $4 AND t.hascheckinphoto = coalesce($5, false) AND ($6 IS NULL OR t.locationid = $6)
+      AND t.salesorderid IS NOT DISTINCT FROM $7 AND t.servicecontractid IS NOT DISTINCT FROM $8
+      AND t.ownerclientid IS NOT DISTINCT FROM $9 AND t.returnreasonid IS NOT DISTINCT FROM $10
+    ORDER BY t.stocklocationid DESC LIMIT 1
+$$;
