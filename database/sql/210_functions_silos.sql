@@ -12142,24 +12142,6 @@ BEGIN
     INSERT INTO dbo."stocklocation" DEFAULT VALUES;
 END $$;
 
--- Silos/StockLocation_StockLocationList
-CREATE TYPE dbo."usp_getstocklocation_stocklocationlist_row" AS ("isactive" boolean, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "isnotunknown" boolean, "dayssincelaststocktake" text, "laststocktakedate" date, "isexcludefromstorageinvoicing" boolean);
-CREATE FUNCTION dbo."usp_getstocklocation_stocklocationlist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "isnotunknown" boolean DEFAULT NULL, "laststocktakedatefrom" date DEFAULT NULL, "laststocktakedateto" date DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_stocklocationlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isactive",
-           t."locationid",
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."isnotunknown",
-           t."dayssincelaststocktake",
-           t."laststocktakedate",
-           t."isexcludefromstorageinvoicing"
-    FROM dbo."stocklocation" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-      AND ($2 IS NULL OR t."locationid" = $2)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_SuggestedDispatchPallet
 CREATE TYPE dbo."usp_getstocklocation_suggesteddispatchpallet_row" AS ("assetid" integer, "dispatchorderid" integer, "dispatchpalletstocklocationid" integer, "dispatchpalletstocklocationname" text, "layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_suggesteddispatchpallet"("assetid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)

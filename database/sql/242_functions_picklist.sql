@@ -5,6 +5,16 @@
 -- open list, Abort a confirmed one. Each has its Undo. Messages starting with '*' are shown to the user.
 -- 210_functions_silos.sql leaves these procedures to this file.
 
+-- When a list was cancelled is text, as the screens read it (the generated table took it for a flag).
+DO $$
+BEGIN
+    IF (SELECT c.data_type FROM information_schema.columns c WHERE c.table_schema = 'dbo' AND c.table_name = 'picklist'
+        AND c.column_name = 'cancelledtext') = 'boolean' THEN
+        ALTER TABLE dbo.picklist ALTER COLUMN cancelledtext DROP DEFAULT, ALTER COLUMN cancelledtext DROP NOT NULL,
+            ALTER COLUMN cancelledtext TYPE text USING NULL;
+    END IF;
+END $$;
+
 -- A list's status, and its counts, from its flags and items.
 CREATE FUNCTION dbo.picklist_calctotals(picklistid integer) RETURNS void LANGUAGE sql AS $$
     UPDATE dbo.picklist p SET
@@ -176,7 +186,9 @@ BEGIN
     ELSE
         PERFORM dbo.picklist_check($1, true, false);
     END IF;
-    UPDATE dbo.picklist p SET iscancelled = NOT coalesce($2, false) WHERE p.picklistid = $1;
+    UPDATE dbo.picklist p SET iscancelled = NOT coalesce($2, false),
+        cancelledtext = CASE WHEN coalesce($2, false) THEN NULL ELSE to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') END
+    WHERE p.picklistid = $1;
     PERFORM dbo.picklist_calctotals($1);
 END $$;
 

@@ -156,7 +156,7 @@ RETURNS SETOF dbo."usp_getasset_search_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- (was generated) Silos/PickList
-CREATE TYPE dbo."usp_getpicklist_row" AS ("addedtext" text, "confirmedtext" text, "picklistid" integer, "fromlocationid" integer, "tolocationid" integer, "pickdate" date, "lastupdatedtext" text, "picklistref" text, "subtitletext" text, "haspicklistitem" boolean, "pickliststatusname" text, "trafficlightid" integer, "iscancelled" boolean, "stocklocationmovementcount" integer, "fromstocklocationid" integer, "iscomplete" boolean, "notes" text, "tostocklocationid" integer, "vehiclereg" text, "completedtext" text, "picklistitemcount" integer, "abortedtext" text, "cancelledtext" boolean, "isinbound" boolean, "isnotcomplete" boolean, "isoutbound" boolean, "isnotcancelled" boolean, "isaborted" boolean, "isnotaborted" boolean, "isopen" boolean, "fromlocationname" text, "tolocationname" text, "fromstocklocationname" text, "tostocklocationname" text, "islocked" boolean);
+CREATE TYPE dbo."usp_getpicklist_row" AS ("addedtext" text, "confirmedtext" text, "picklistid" integer, "fromlocationid" integer, "tolocationid" integer, "pickdate" date, "lastupdatedtext" text, "picklistref" text, "subtitletext" text, "haspicklistitem" boolean, "pickliststatusname" text, "trafficlightid" integer, "iscancelled" boolean, "stocklocationmovementcount" integer, "fromstocklocationid" integer, "iscomplete" boolean, "notes" text, "tostocklocationid" integer, "vehiclereg" text, "completedtext" text, "picklistitemcount" integer, "abortedtext" text, "cancelledtext" text, "isinbound" boolean, "isnotcomplete" boolean, "isoutbound" boolean, "isnotcancelled" boolean, "isaborted" boolean, "isnotaborted" boolean, "isopen" boolean, "fromlocationname" text, "tolocationname" text, "fromstocklocationname" text, "tostocklocationname" text, "islocked" boolean);
 CREATE FUNCTION dbo."usp_getpicklist"("picklistid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getpicklist_row" LANGUAGE sql STABLE AS $$
     SELECT t."addedtext",
@@ -424,4 +424,24 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_stockcagelist_row" LANGUAGE sql
     WHERE ($1 IS NULL OR upper(t."stocklocationname") = upper($1))
       AND ($2 IS NULL OR t."stocktakeid" = $2)
     ORDER BY t."stocktakestocklocationid"
+$$;
+
+-- Warehouse places (stock locations and delivery areas) by their own names.
+-- (was generated) Silos/StockLocation_StockLocationList
+CREATE TYPE dbo."usp_getstocklocation_stocklocationlist_row" AS ("isactive" boolean, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "isnotunknown" boolean, "dayssincelaststocktake" text, "laststocktakedate" date, "isexcludefromstorageinvoicing" boolean);
+CREATE FUNCTION dbo."usp_getstocklocation_stocklocationlist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "isnotunknown" boolean DEFAULT NULL, "laststocktakedatefrom" date DEFAULT NULL, "laststocktakedateto" date DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stocklocationlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isactive",
+           t."locationid",
+           t."stocklocationid",
+           t."stocklocationname",
+           t."isnotunknown",
+           t."dayssincelaststocktake",
+           t."laststocktakedate",
+           t."isexcludefromstorageinvoicing"
+    FROM dbo."stocklocation" t
+    WHERE t."stocklocationtypeid" IN (1, 5) AND (NOT coalesce($1, false) OR t."isactive")
+      AND ($3 IS NULL OR upper(t."stocklocationname") = upper(btrim($3)))
+      AND ($2 IS NULL OR t."locationid" = $2)
+    ORDER BY t."stocklocationid"
 $$;
