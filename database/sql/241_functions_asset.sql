@@ -26,11 +26,12 @@ BEGIN
             END IF;
             INSERT INTO dbo.movement (assetid, salesorderlineid, salesorderid, movementtypeid, fromstocklocationfullname,
                     tostocklocationfullname, tostocklocationid, toparentstocklocationid, istostocklayer, stockcagestocklocationid,
-                    assetserialno, addeddatetime)
+                    assetserialno, assetmodelid, assettypeid, manufacturerid, consignmentclientid, servicecontractid, addeddatetime)
             VALUES (l.assetid, l.salesorderlineid, l.salesorderid, CASE WHEN v_old IS NULL THEN 1 ELSE 2 END,
                     coalesce(dbo.stocklocation_fullname(v_old), (SELECT d.stocklocationname FROM dbo.stocklocation d
                         WHERE d.stocklocationid = l.deliverypalletstocklocationid)),
-                    dbo.stocklocation_fullname(v_layer), v_layer, v_cage, true, v_cage, l.assetserialno, localtimestamp);
+                    dbo.stocklocation_fullname(v_layer), v_layer, v_cage, true, v_cage, l.assetserialno, l.assetmodelid, l.assettypeid,
+                    l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp);
         END IF;
         UPDATE dbo.asset a SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
             isinstock = v_layer IS NOT NULL, isstocklayer = v_layer IS NOT NULL,
@@ -260,4 +261,33 @@ CREATE FUNCTION dbo.usp_ProcessAssetInstance_UpdateReverseRepairYNAnswerID(asset
 RETURNS void LANGUAGE sql AS $$
     UPDATE dbo.salesorderline x SET reverserepairynanswerid = (SELECT y.ynanswerid FROM dbo.ynanswer y WHERE y.ynanswername = 'No')
     WHERE x.assetinstanceid = $1;
+$$;
+
+-- Asset Processing: the line last checked in, and the checked-in lines of a serial number (searched whole).
+CREATE TYPE dbo.usp_getsalesorderline_lastcheckedin_row AS (hascompleteassetserviceitem boolean, istriagecheckinandprocess boolean,
+    salesorderlineid integer);
+CREATE FUNCTION dbo.usp_GetSalesOrderLine_LastCheckedIn()
+RETURNS SETOF dbo.usp_getsalesorderline_lastcheckedin_row LANGUAGE sql STABLE AS $$
+    SELECT EXISTS (SELECT 1 FROM dbo.assetserviceitem s WHERE s.salesorderlineid = t.salesorderlineid AND s.processeddatetime IS NOT NULL),
+           t.istriagecheckinandprocess, t.salesorderlineid
+    FROM dbo.salesorderline t WHERE t.checkedindate IS NOT NULL
+    ORDER BY t.salesorderlineid DESC LIMIT 1
+$$;
+
+CREATE TYPE dbo.usp_getsalesorderline_processingsearch_row AS (assetmodelname text, assetserialno text, assetstatusname text,
+    assettypename text, consignmentclientname text, manufacturername text, moduleserialno text, salesorderlineid integer,
+    servicecontractname text, trafficlightid integer, weighbridgeticketname text);
+CREATE FUNCTION dbo.usp_GetSalesOrderLine_ProcessingSearch(dbsearchtext text DEFAULT NULL, salesorderlineid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getsalesorderline_processingsearch_row LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.assetmodelid), t.assetserialno,
+           (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = t.assetstatusid),
+           (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid),
+           (SELECT x.manufacturername FROM dbo.manufacturer x WHERE x.manufacturerid = t.manufacturerid), t.moduleserialno,
+           t.salesorderlineid, (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid),
+           t.trafficlightid, t.weighbridgeticketname
+    FROM dbo.salesorderline t
+    WHERE t.checkedindate IS NOT NULL AND ($1 IS NULL OR upper(t.assetserialno) = upper(btrim($1)))
+      AND ($2 IS NULL OR t.salesorderlineid = $2)
+    ORDER BY t.salesorderlineid DESC
 $$;

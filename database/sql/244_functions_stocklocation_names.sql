@@ -445,3 +445,142 @@ RETURNS SETOF dbo."usp_getstocklocation_stocklocationlist_row" LANGUAGE sql STAB
       AND ($2 IS NULL OR t."locationid" = $2)
     ORDER BY t."stocklocationid"
 $$;
+
+-- Searches of an asset by its serial number, and the asset movements list, filtered on what they are sent
+-- (the generated forms left these filters out).
+-- (was generated) Silos/Asset_SimpleSearch
+CREATE TYPE dbo."usp_getasset_simplesearch_row" AS ("assetid" integer, "ischeckinphotoreq" boolean, "isinstock" boolean, "salesorderlineid" integer, "hascheckinphoto" boolean, "isdestroyed" boolean, "issimrecoveryatdestruction" boolean, "locationid" integer, "isconveyor" boolean, "isconveyorormoreworkreq" boolean);
+CREATE FUNCTION dbo."usp_getasset_simplesearch"("dbsearchtext" text DEFAULT NULL, "isinstock" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_simplesearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."ischeckinphotoreq",
+           t."isinstock",
+           t."salesorderlineid",
+           t."hascheckinphoto",
+           t."isdestroyed",
+           t."issimrecoveryatdestruction",
+           t."locationid",
+           t."isconveyor",
+           t."isconveyorormoreworkreq"
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper(btrim($1))) AND (NOT coalesce($2, false) OR t."isinstock") AND ($3 IS NULL OR t."locationid" = $3)
+    ORDER BY t."assetid"
+$$;
+
+-- (was generated) Silos/Asset_StockTakeSearch
+CREATE TYPE dbo."usp_getasset_stocktakesearch_row" AS ("assetid" integer, "assetmodelid" integer, "assetstatusname" text, "assettypeid" integer, "badgeclientid" integer, "consignmentclientname" text, "hascheckinphoto" boolean, "hasmoduleserialno" boolean, "isassetmodelreq" boolean, "isbadgeclientreq" boolean, "iscompositemoduleserialnoreq" boolean, "islabelclientreq" boolean, "ismanufacturerserialnoreq" boolean, "ismoduleserialnoreq" boolean, "labelclientid" integer, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "servicecontractname" text, "stocklocationfullname" text, "stocktakeitemstatusid" integer, "stocktakestocklocationid" integer, "assetstatusid" integer, "criticalfailurecategoryname" text, "servicecontractid" integer, "parentstocklocationfullname" text, "assettypename" text, "isallfoundinassetaudit" boolean, "modelgroupname" text, "consignmentclientid" integer, "isforeignasset" boolean, "compositeownerclientname" text, "locationid" integer, "workflowtypename" text, "workflowtypetrafficlightid" integer, "dispatchorderavailabletoprocessbyuid" integer, "dispatchorderid" integer, "dispatchorderno" integer, "isallinvalidasset" boolean, "isdispatchlayer" boolean, "isinternalstockcagereq" boolean, "isgasregulator" boolean);
+CREATE FUNCTION dbo."usp_getasset_stocktakesearch"("stocktakestocklocationid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_stocktakesearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."badgeclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."hascheckinphoto",
+           t."hasmoduleserialno",
+           t."isassetmodelreq",
+           t."isbadgeclientreq",
+           t."iscompositemoduleserialnoreq",
+           t."islabelclientreq",
+           t."ismanufacturerserialnoreq",
+           t."ismoduleserialnoreq",
+           t."labelclientid",
+           t."manufacturerid",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."stocklocationfullname",
+           t."stocktakeitemstatusid",
+           t."stocktakestocklocationid",
+           t."assetstatusid",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."servicecontractid",
+           t."parentstocklocationfullname",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."isallfoundinassetaudit",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."consignmentclientid",
+           t."isforeignasset",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."locationid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."workflowtypetrafficlightid",
+           t."dispatchorderavailabletoprocessbyuid",
+           t."dispatchorderid",
+           t."dispatchorderno",
+           t."isallinvalidasset",
+           t."isdispatchlayer",
+           t."isinternalstockcagereq",
+           t."isgasregulator"
+    FROM dbo."asset" t
+    WHERE ($2 IS NULL OR upper(t."assetserialno") = upper(btrim($2)))
+    ORDER BY t."assetid"
+$$;
+
+-- (was generated) Silos/Asset_StocktakeSimpleSearch
+CREATE TYPE dbo."usp_getasset_stocktakesimplesearch_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "manufacturername" text, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer);
+CREATE FUNCTION dbo."usp_getasset_stocktakesimplesearch"("dbsearchtext" text DEFAULT NULL, "assetid" integer DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_stocktakesimplesearch_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
+           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid"),
+           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
+           t."stocktakestocklocationid",
+           t."trafficlightid"
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper(btrim($1)))
+      AND ($2 IS NULL OR t."assetid" = $2)
+    ORDER BY t."assetid"
+$$;
+
+-- (was generated) Silos/Movement_List
+CREATE TYPE dbo."usp_getmovement_list_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "fromstocklocationfullname" text, "manufacturerid" integer, "modelgroupname" text, "movementid" integer, "movementtypeid" integer, "movementtypename" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "fromlocationid" integer, "chargeabledispatchorderid" integer, "chargeabledispatchorderno" text, "dispatchorderid" integer, "dispatchorderno" integer, "addeddatetime" timestamp, "addedbyuid" integer, "filterfromstocklocationname" text, "filtertostocklocationname" text, "addedbyuserinitals" text, "hasstocktakeid" integer, "stocktakeid" integer, "stocktakeref" text, "compositeownerclientid" integer, "compositeownerclientname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer);
+CREATE FUNCTION dbo."usp_getmovement_list"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "chargeabledispatchorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "filterfromstocklocationname" text DEFAULT NULL, "filtertostocklocationname" text DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelid",
+           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           t."assettypeid",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."fromstocklocationfullname",
+           t."manufacturerid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."movementid",
+           t."movementtypeid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."tostocklocationfullname",
+           t."fromlocationid",
+           t."chargeabledispatchorderid",
+           t."chargeabledispatchorderno",
+           t."dispatchorderid",
+           t."dispatchorderno",
+           t."addeddatetime",
+           t."addedbyuid",
+           t."filterfromstocklocationname",
+           t."filtertostocklocationname",
+           t."addedbyuserinitals",
+           t."hasstocktakeid",
+           t."stocktakeid",
+           t."stocktakeref",
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."modelgroupid",
+           t."workflowtypeid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."servicecontractid"
+    FROM dbo."movement" t
+    WHERE ($1 IS NULL OR t."addeddatetime"::date >= $1) AND ($2 IS NULL OR t."addeddatetime"::date <= $2) AND ($3 IS NULL OR t."assetmodelid" = $3) AND ($4 IS NULL OR upper(t."assetserialno") = upper(btrim($4))) AND ($5 IS NULL OR t."assettypeid" = $5) AND ($6 IS NULL OR t."consignmentclientid" = $6) AND ($7 IS NULL OR t."manufacturerid" = $7) AND ($8 IS NULL OR t."movementtypeid" = $8)
+    ORDER BY t."movementid"
+$$;
