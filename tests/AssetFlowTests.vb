@@ -51,6 +51,20 @@ Public Class AssetFlowTests
   End Sub
 
   <Fact>
+  Public Sub StorageOfACageStartsAndEndsForTheAssetsInIt()
+    Dim placed = CheckIn("AF-STORAGE")
+    Dim started = _dal.AssetStorage_Add.Execute(Nothing, Nothing, "C" & placed.CageID, 1)
+    Assert.True(started.Success, started.ExtendedErrorMessage)
+    Assert.Equal(1, started.ReturnValue)
+
+    Dim ended = _dal.AssetStorage_End.Execute(Nothing, Nothing, "C" & placed.CageID, 1)
+    Assert.Equal(1, ended.ReturnValue)
+    Assert.Equal(0, _dal.AssetStorage_End.Execute(Nothing, Nothing, "C" & placed.CageID, 1).ReturnValue) ' ended already
+    Dim storage = _dal.AssetStorage.Get(placed.LineID).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal(Date.Today, storage.Field(Of Date)(Silos.AssetStorage.Fields.ENDDATE))
+  End Sub
+
+  <Fact>
   Public Sub ProcessingStepsComeFromTheServiceContractAndASavedStepIsProcessed()
     Dim contract = _dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "AF contract", Nothing, False, Nothing, True)
     Assert.True(contract.Success, contract.ExtendedErrorMessage)
