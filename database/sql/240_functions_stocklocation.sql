@@ -235,15 +235,19 @@ BEGIN
     v_location := coalesce(v_parent.locationid, $4, v_item.locationid);
     INSERT INTO dbo.stocklocationmovement (itemstocklocationid, movementtypeid, fromstocklocationstocklocationid, fromlocationid,
             tostocklocationstocklocationid, tolocationid, isstockcage, ishandlingunit, isdeliverypallet, isdispatchpallet,
-            itemstocklocationtypeid, picklistid, haspicklistid, addeddatetime, addeddate)
+            itemstocklocationtypeid, picklistid, haspicklistid, picklistref, addeddatetime, addeddate)
     VALUES (v_item.stocklocationid, 2, v_item.parentstocklocationid, v_item.locationid, v_parent.stocklocationid, v_location,
             v_item.stocklocationtypeid = 3, v_item.stocklocationtypeid = 7, v_item.stocklocationtypeid = 2,
             v_item.stocklocationtypeid = 8, v_item.stocklocationtypeid, $5, CASE WHEN $5 IS NOT NULL THEN 1 ELSE 0 END,
-            localtimestamp, current_date);
+            (SELECT p.picklistref FROM dbo.picklist p WHERE p.picklistid = $5), localtimestamp, current_date);
     UPDATE dbo.stocklocation s SET parentstocklocationid = v_parent.stocklocationid, parentstocklocationname = v_parent.stocklocationname,
         locationid = v_location, handlingunitstocklocationid = CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
-        isparenthandlingunit = coalesce(v_parent.stocklocationtypeid = 7, false)
+        isparenthandlingunit = coalesce(v_parent.stocklocationtypeid = 7, false),
+        stocklocationstocklocationid = CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.parentstocklocationid ELSE v_parent.stocklocationid END
     WHERE s.stocklocationid = v_item.stocklocationid;
+    -- cages in a handling unit stand in the handling unit's place
+    UPDATE dbo.stocklocation s SET stocklocationstocklocationid = v_parent.stocklocationid
+    WHERE v_item.stocklocationtypeid = 7 AND s.parentstocklocationid = v_item.stocklocationid;
     -- what stands in the item (layers, cages of a handling unit, their assets) moves with it
     UPDATE dbo.stocklocation s SET locationid = v_location
     WHERE s.parentstocklocationid = v_item.stocklocationid OR s.parentstocklocationid IN
@@ -495,8 +499,8 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcage_row" LANGUAGE sql STABLE AS $$
            t."consignmentclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."isinternal",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           dbo.stocklocation_fullname(t."handlingunitstocklocationid"),
+           dbo.stocklocation_fullname(t."stocklocationstocklocationid"),
            t."stockcageassetmodelid",
            t."stockcageassetstatusid",
            t."stockcagefailurecategoryid",
@@ -579,8 +583,8 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE A
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
            t."consignmentclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
+           dbo.stocklocation_fullname(t."handlingunitstocklocationid"),
+           dbo.stocklocation_fullname(t."stocklocationstocklocationid"),
            t."stocklocationstocklocationid",
            (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
            t."trafficlightid",
@@ -643,4 +647,27 @@ RETURNS SETOF dbo."usp_getstocklocation_stocktakesearch_row" LANGUAGE sql STABLE
     FROM dbo."stocklocation" t
     WHERE ($2 IS NULL OR upper(t."stocklocationname") = upper(btrim($2)))
     ORDER BY t."stocklocationid"
+$$;
+
+-- Check-in's suggested cage: the newest open cage made for assets of exactly these attributes (in that
+-- warehouse), which GenerateStockCage makes when there is none.
+CREATE TYPE dbo.usp_getstocklocation_suggestedstockcagecheckin_row AS (assetmatchtypeid integer, assetmodelid integer, assettypeid integer,
+    consignmentclientid integer, hascheckinphoto boolean, layercount integer, locationid integer, parentstocklocationfullname text,
+    salesorderid integer, servicecontractid integer, stockcagestocklocationid integer, stockcagestocklocationname text,
+    compositeownerclientid integer, returnreasonid integer);
+CREATE FUNCTION dbo.usp_GetStockLocation_SuggestedStockCageCheckIn(assetmatchtypeid integer DEFAULT NULL, assetmodelid integer DEFAULT NULL,
+        assettypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL, hascheckinphoto boolean DEFAULT NULL,
+        locationid integer DEFAULT NULL, salesorderid integer DEFAULT NULL, servicecontractid integer DEFAULT NULL,
+        compositeownerclientid integer DEFAULT NULL, returnreasonid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getstocklocation_suggestedstockcagecheckin_row LANGUAGE sql STABLE AS $$
+    SELECT t.assetmatchtypeid, t.assetmodelid, t.assettypeid, t.consignmentclientid, t.hascheckinphoto, t.layercount, t.locationid,
+           dbo.stocklocation_fullname(t.parentstocklocationid), t.salesorderid, t.servicecontractid, t.stocklocationid, t.stocklocationname,
+           t.ownerclientid, t.returnreasonid
+    FROM dbo.stocklocation t
+    WHERE t.stocklocationtypeid = 3 AND t.isactive AND NOT t.iscomplete AND NOT t.isclosed AND NOT t.isinternal
+      AND t.assetmatchtypeid IS NOT DISTINCT FROM $1 AND t.assetmodelid IS NOT DISTINCT FROM $2 AND t.assettypeid IS NOT DISTINCT FROM $3
+      AND t.consignmentclientid IS NOT DISTINCT FROM $4 AND t.hascheckinphoto = coalesce($5, false) AND ($6 IS NULL OR t.locationid = $6)
+      AND t.salesorderid IS NOT DISTINCT FROM $7 AND t.servicecontractid IS NOT DISTINCT FROM $8
+      AND t.ownerclientid IS NOT DISTINCT FROM $9 AND t.returnreasonid IS NOT DISTINCT FROM $10
+    ORDER BY t.stocklocationid DESC LIMIT 1
 $$;
