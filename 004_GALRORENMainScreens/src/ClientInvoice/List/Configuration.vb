@@ -75,6 +75,9 @@ Namespace ClientInvoice.List
             Me.ScreenName = "ClientInvoice.List"
             Me.ScreenTitle = "Client Statements/Invoices"
 
+            ' The access check reads the grid tab's security group, so the fields come first.
+            If _fields Is Nothing Then _fields = New Fields(Me)
+
             'Access Denied
             If WinForms.Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType(Me.Fields.GridTab.RecordType, True) = WinForms.Security.PermissionType.AccessDenied Then
                 AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", Me.Fields.GridTab.RecordType),
