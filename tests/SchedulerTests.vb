@@ -140,33 +140,37 @@ Public Class SchedulerTests
   End Sub
 
   ''' <summary>
-  ''' ForeignAssetConsignmentClientEmailer (638): the consignment client with new foreign assets and a recipient
-  ''' gets one e-mail listing them, the lines are marked sent, and the next run sends nothing.
+  ''' RepatAssetSuggestedOwnerEmailer (642): the suggested owner with new repatriation lines and a recipient gets
+  ''' one e-mail listing them, only those lines are marked sent, and the next run sends nothing.
   ''' </summary>
   <Fact>
-  Public Sub ForeignAssetConsignmentEmailerSendsEachClientOnce()
+  Public Sub RepatSuggestedOwnerEmailerSendsEachOwnerOnce()
     Dim suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
-    Dim clientID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", "Consignee " & suffix))
+    Dim ownerID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", "Owner " & suffix))
     Dim silentID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", "No Recipient " & suffix))
-    Scalar("INSERT INTO dbo.Contact (ClientID, ContactName, EmailAddress, IsActive, IsForeignAssetRecipient) VALUES (@p0, 'Goods In', @p1, true, true)",
-           clientID, $"goods-{suffix}@example.test")
-    Dim sql = "INSERT INTO dbo.SalesOrderLine (AssetSerialNo, ConsignmentClientID, ForeignAssetStatusID) VALUES (@p0, @p1, 1) RETURNING SalesOrderLineID"
-    Dim line = CInt(Scalar(sql, "FA" & suffix, clientID))
-    Dim silent = CInt(Scalar(sql, "NR" & suffix, silentID))
+    Scalar("INSERT INTO dbo.Contact (ClientID, ContactName, EmailAddress, IsActive, IsRepatAssetSuggestedOwnerRecipient) VALUES (@p0, 'Returns', @p1, true, true)",
+           ownerID, $"returns-{suffix}@example.test")
+    Dim sql = "INSERT INTO dbo.SalesOrderLine (AssetSerialNo, CompositeOwnerClientID, IsRepatriation, RepatAssetStatusID) VALUES (@p0, @p1, true, @p2) RETURNING SalesOrderLineID"
+    Dim line = CInt(Scalar(sql, "RP" & suffix, ownerID, RepatAssetStatus.SuggestedOwnerEmailNotSent))
+    Dim decided = CInt(Scalar(sql, "DC" & suffix, ownerID, RepatAssetStatus.OwnerDecisionInProgress))
+    Dim silent = CInt(Scalar(sql, "NR" & suffix, silentID, RepatAssetStatus.SuggestedOwnerEmailNotSent))
     OpenDataLayer()
     Dim before = _hosts.Messages().Count
 
-    Dim result = JobManager.Execute(Nothing, DBScheduleJobDef.CustomForeignAssetConsignmentClientEmailer, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Dim result = JobManager.Execute(Nothing, DBScheduleJobDef.CustomRepatAssetSuggestedOwnerEmailer, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
 
     Assert.True(result.Result = EventStatus.Success, result.JobErrorMessage)
+    Threading.Thread.Sleep(500)
     Dim messages = _hosts.Messages().Skip(before).ToList()
     Assert.Single(messages)
-    Assert.Contains($"goods-{suffix}@example.test", messages(0))
-    Assert.Contains("Subject: Foreign Assets (Pending) - Consignee " & suffix, messages(0))
-    Assert.Equal(CInt(ForeignAssetStatus.ConsignmentEmailSent), CInt(Scalar("SELECT ForeignAssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", line)))
-    Assert.Equal(CInt(ForeignAssetStatus.ConsignmentEmailNotSent), CInt(Scalar("SELECT ForeignAssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", silent)))
+    Assert.Contains($"returns-{suffix}@example.test", messages(0))
+    Assert.Contains("Subject: Asset Repatriation - Owner " & suffix, messages(0))
+    Dim status = Function(id As Integer) CInt(Scalar("SELECT RepatAssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", id))
+    Assert.Equal(CInt(RepatAssetStatus.SuggestedOwnerEmailSent), status(line))
+    Assert.Equal(CInt(RepatAssetStatus.OwnerDecisionInProgress), status(decided))
+    Assert.Equal(CInt(RepatAssetStatus.SuggestedOwnerEmailNotSent), status(silent))
 
-    Dim again = JobManager.Execute(Nothing, DBScheduleJobDef.CustomForeignAssetConsignmentClientEmailer, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Dim again = JobManager.Execute(Nothing, DBScheduleJobDef.CustomRepatAssetSuggestedOwnerEmailer, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
     Assert.True(again.Result = EventStatus.Success, again.JobErrorMessage)
     Threading.Thread.Sleep(500)
     Assert.Equal(before + 1, _hosts.Messages().Count)

@@ -6131,6 +6131,34 @@ $$;
 -- ForeignAsset
 -- ----------------------------------------------------------------------------------------------------
 
+-- Silos/ForeignAsset_ConsignmentRecipientList
+CREATE TYPE dbo."usp_getforeignasset_consignmentrecipientlist_row" AS ("consignmentclientid" integer, "displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "isexternal" boolean);
+CREATE FUNCTION dbo."usp_getforeignasset_consignmentrecipientlist"("consignmentclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getforeignasset_consignmentrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           t."displayname",
+           t."emailaddress",
+           t."isbcc",
+           t."iscc",
+           t."isexternal"
+    FROM dbo."foreignasset" t
+    ORDER BY t."foreignassetid"
+$$;
+
+-- Silos/ForeignAsset_OriginatorRecipientList
+CREATE TYPE dbo."usp_getforeignasset_originatorrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "originatorclientid" integer, "isexternal" boolean);
+CREATE FUNCTION dbo."usp_getforeignasset_originatorrecipientlist"("originatorclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getforeignasset_originatorrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."displayname",
+           t."emailaddress",
+           t."isbcc",
+           t."iscc",
+           t."originatorclientid",
+           t."isexternal"
+    FROM dbo."foreignasset" t
+    ORDER BY t."foreignassetid"
+$$;
+
 -- ----------------------------------------------------------------------------------------------------
 -- Haulier
 -- ----------------------------------------------------------------------------------------------------
@@ -7488,20 +7516,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAsset
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/RepatAsset_SuggestedOwnerRecipientList
-CREATE TYPE dbo."usp_getrepatasset_suggestedownerrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "suggestedownerclientid" integer, "isexternal" boolean);
-CREATE FUNCTION dbo."usp_getrepatasset_suggestedownerrecipientlist"("suggestedownerclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatasset_suggestedownerrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."displayname",
-           t."emailaddress",
-           t."isbcc",
-           t."iscc",
-           t."suggestedownerclientid",
-           t."isexternal"
-    FROM dbo."repatasset" t
-    ORDER BY t."repatassetid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ReportFile
@@ -9046,6 +9060,74 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetactiontext_row" LANGUAGE sq
     ORDER BY t."salesorderlineid"
 $$;
 
+-- Silos/SalesOrderLine_ForeignAssetConfirmedList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "labelclientname" text, "locationid" integer, "manufacturername" text, "originatorclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "manufactureyear" integer, "salesorderno" integer, "foreignassetstatusid" integer, "foreignassetstatusname" text, "destructionapproveddatetime" timestamp, "dispatchapproveddatetime" timestamp, "foreignassetoriginatorclientemailsentdatetime" timestamp, "moduleserialno" text, "manufacturerserialno" text, "originatorclientname" text, "locationname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetconfirmedlist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           t."compositedeliverydate",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."labelclientname",
+           t."locationid",
+           t."manufacturername",
+           t."originatorclientid",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."trafficlightid",
+           t."manufactureyear",
+           t."salesorderno",
+           t."foreignassetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
+           t."destructionapproveddatetime",
+           t."dispatchapproveddatetime",
+           t."foreignassetoriginatorclientemailsentdatetime",
+           t."moduleserialno",
+           t."manufacturerserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."consignmentclientid" = $3)
+      AND ($4 IS NULL OR t."locationid" = $4)
+      AND ($6 IS NULL OR t."salesorderid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetConfirmedSummaryList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" AS ("foreignassetconfirmedcount" integer, "originatorclientid" integer, "originatorclientname" text, "originatoremailnotsentcount" integer, "originatoremailsentcount" integer, "hasoriginatoremailnotsent" boolean, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "hasoriginatoremailsent" boolean, "originatordaysexpiredcount" integer, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist"("originatorclientid" integer DEFAULT NULL, "hasoriginatoremailnotsent" boolean DEFAULT NULL, "hasactiveforeignassetrecipient" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."foreignassetconfirmedcount",
+           t."originatorclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."originatoremailnotsentcount",
+           t."originatoremailsentcount",
+           t."hasoriginatoremailnotsent",
+           t."approvedfordestructioncount",
+           t."approvedfordispatchcount",
+           t."hasoriginatoremailsent",
+           t."originatordaysexpiredcount",
+           t."hasnoactiveforeignassetrecipient",
+           t."hasactiveforeignassetrecipient"
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetConsignmentClientEmailSent
+CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetconsignmentclientemailsent"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetConsignmentClientEmailSent', "usp_processsalesorderline_foreignassetconsignmentclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
 -- Silos/SalesOrderLine_ForeignAssetDecision
 CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetdecision"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "foreignassetactiontextid" integer DEFAULT NULL, "foreignassetdecisionid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "suggestedownerclientid" integer DEFAULT NULL, "compositebadgelabelclientid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -9144,6 +9226,66 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist_row
            t."hasdropdown",
            t."originatordaysexpiredcount"
     FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetOriginatorClientEmailSent
+CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetoriginatorclientemailsent"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetOriginatorClientEmailSent', "usp_processsalesorderline_foreignassetoriginatorclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ForeignAssetPendingList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendinglist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "foreignassetconsignmentclientemailsentdatetime" timestamp, "foreignassetstatusname" text, "labelclientname" text, "locationname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "salesorderlineid" integer, "salesorderno" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendinglist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendinglist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           t."assettypename",
+           t."badgeclientname",
+           t."compositedeliverydate",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."foreignassetconsignmentclientemailsentdatetime",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
+           t."labelclientname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."manufacturername",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."salesorderlineid",
+           t."salesorderno"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."consignmentclientid" = $3)
+      AND ($4 IS NULL OR t."locationid" = $4)
+      AND ($5 IS NULL OR t."salesorderid" = $5)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetPendingSummaryList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "foreignassetpendingcount" integer, "consignmentdecisioninprogresscount" integer, "consignmentemailnotsentcount" integer, "consignmentemailsentcount" integer, "consignmentimportinprogresscount" integer, "hasconsignmentdecisioninprogress" boolean, "hasconsignmentemailnotsent" boolean, "hasconsignmentimportinprogress" boolean, "isimportable" boolean, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendingsummarylist"("consignmentclientid" integer DEFAULT NULL, "hasconsignmentemailnotsent" boolean DEFAULT NULL, "hasactiveforeignassetrecipient" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."foreignassetpendingcount",
+           t."consignmentdecisioninprogresscount",
+           t."consignmentemailnotsentcount",
+           t."consignmentemailsentcount",
+           t."consignmentimportinprogresscount",
+           t."hasconsignmentdecisioninprogress",
+           t."hasconsignmentemailnotsent",
+           t."hasconsignmentimportinprogress",
+           t."isimportable",
+           t."hasnoactiveforeignassetrecipient",
+           t."hasactiveforeignassetrecipient"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -10108,104 +10250,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatassetdispatchdestructionlist_row" 
            t."isdispatchable",
            t."dispatchrequiredcount",
            t."approvedfordestructioncount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."compositeownerclientid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_RepatList
-CREATE TYPE dbo."usp_getsalesorderline_repatlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "compositeownerclientid" integer, "consignmentclientname" text, "labelclientname" text, "locationid" integer, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "repatassetstatusid" integer, "repatassetstatusname" text, "repatsuggestedowneremailsentdatetime" timestamp, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "destructionapproveddatetime" timestamp, "dispatchapproveddatetime" timestamp, "repatallowneremailsentdatetime" timestamp, "compositeownerclientname" text, "consignmentclientid" integer, "dispatchorderid" integer, "hasdispatchorderid" integer, "locationname" text, "modelgroupid" integer, "modelgroupname" text, "returnreasonid" integer, "returnreasonname" text, "handlingunitstocklocationname" text, "stocklocationname" text, "stocklocationstocklocationname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatlist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "repatassetstatusid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "destructionapprovedfromdate" date DEFAULT NULL, "destructionapprovedtodate" date DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assettypeid",
-           t."assettypename",
-           t."badgeclientname",
-           t."compositedeliverydate",
-           t."compositeownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."labelclientname",
-           t."locationid",
-           t."manufacturername",
-           t."manufacturerserialno",
-           t."manufactureyear",
-           t."moduleserialno",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."repatassetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."repatassetstatusid"),
-           t."repatsuggestedowneremailsentdatetime",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."salesorderno",
-           t."trafficlightid",
-           t."destructionapproveddatetime",
-           t."dispatchapproveddatetime",
-           t."repatallowneremailsentdatetime",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           t."consignmentclientid",
-           t."dispatchorderid",
-           t."hasdispatchorderid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."modelgroupid",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           t."returnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."handlingunitstocklocationname",
-           t."stocklocationname",
-           t."stocklocationstocklocationname"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."compositeownerclientid" = $3)
-      AND ($4 IS NULL OR t."locationid" = $4)
-      AND ($6 IS NULL OR t."salesorderid" = $6)
-      AND ($7 IS NULL OR t."consignmentclientid" = $7)
-      AND ($8 IS NULL OR t."modelgroupid" = $8)
-      AND ($9 IS NULL OR t."returnreasonid" = $9)
-      AND ($10 IS NULL OR t."destructionapproveddate" >= $10)
-      AND ($11 IS NULL OR t."destructionapproveddate"::date <= $11::date)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_RepatSuggestedOwnerEmailSent
-CREATE FUNCTION dbo."usp_processsalesorderline_repatsuggestedowneremailsent"("salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_RepatSuggestedOwnerEmailSent', "usp_processsalesorderline_repatsuggestedowneremailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_RepatSummaryList
-CREATE TYPE dbo."usp_getsalesorderline_repatsummarylist_row" AS ("allownersemailnotsentcount" boolean, "allownersemailsentcount" boolean, "allownersnotificationexpiredcount" boolean, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "compositeownerclientid" integer, "compositeownerclientname" text, "hasownerdecisioninprogress" boolean, "hasownerimportinprogress" boolean, "hassuggestedowneremailnotsent" boolean, "ownerdecisioninprogresscount" integer, "ownerimportinprogresscount" integer, "repatassetactionid" integer, "repatassetpendingcount" integer, "suggestedowneremailnotsentcount" integer, "suggestedowneremailsentcount" integer, "suggestedownernotificationexpiredcount" integer, "isnotindustrylist" boolean, "hasdispatchanddestruction" boolean, "dispatchrequiredcount" integer, "isimportable" boolean, "hasnoactiverepatassetsuggestedownerrecipient" boolean, "hasactiverepatassetsuggestedownerrecipient" boolean, "hasundorepatassetactionimportinprogress" boolean, "hasnoundorepatassetactionimportinprogress" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatsummarylist"("compositeownerclientid" integer DEFAULT NULL, "hassuggestedowneremailnotsent" boolean DEFAULT NULL, "hasactiverepatassetsuggestedownerrecipient" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatsummarylist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."allownersemailnotsentcount",
-           t."allownersemailsentcount",
-           t."allownersnotificationexpiredcount",
-           t."approvedfordestructioncount",
-           t."approvedfordispatchcount",
-           t."compositeownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           t."hasownerdecisioninprogress",
-           t."hasownerimportinprogress",
-           t."hassuggestedowneremailnotsent",
-           t."ownerdecisioninprogresscount",
-           t."ownerimportinprogresscount",
-           t."repatassetactionid",
-           t."repatassetpendingcount",
-           t."suggestedowneremailnotsentcount",
-           t."suggestedowneremailsentcount",
-           t."suggestedownernotificationexpiredcount",
-           t."isnotindustrylist",
-           t."hasdispatchanddestruction",
-           t."dispatchrequiredcount",
-           t."isimportable",
-           t."hasnoactiverepatassetsuggestedownerrecipient",
-           t."hasactiverepatassetsuggestedownerrecipient",
-           t."hasundorepatassetactionimportinprogress",
-           t."hasnoundorepatassetactionimportinprogress"
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR t."compositeownerclientid" = $1)
     ORDER BY t."salesorderlineid"

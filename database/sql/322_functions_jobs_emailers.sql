@@ -1,15 +1,6 @@
 -- The e-mail jobs' lists and "sent" marks (GALROREN/Common/Jobs *Emailer): each list selects what its
 -- name says, and a sent mark moves the line on, so a job sends each mail once.
 
--- ForeignAssetStatus names (the enum ForeignAssetStatus), which the foreign-asset lists show.
-ALTER TABLE dbo.ForeignAssetStatus ADD COLUMN IF NOT EXISTS ForeignAssetStatusName text;
-INSERT INTO dbo.ForeignAssetStatus (ForeignAssetStatusID, ForeignAssetStatusName, IsAllConsignment, IsAllOriginator)
-SELECT v.id, v.name, v.id <= 4, v.id >= 5
-FROM (VALUES (1, 'Consignment Email Not Sent'), (2, 'Consignment Email Sent'), (3, 'Consignment Import In Progress'),
-             (4, 'Consignment Decision In Progress'), (5, 'Originator Email Not Sent'), (6, 'Originator Email Sent'),
-             (7, 'Originator Notification Expired'), (8, 'Approved For Destruction'), (9, 'Approved For Dispatch')) AS v(id, name)
-WHERE NOT EXISTS (SELECT 1 FROM dbo.ForeignAssetStatus s WHERE s.ForeignAssetStatusID = v.id);
-
 -- The Config texts and dates the jobs read, where still empty.
 UPDATE dbo.Config SET
     ForeignAsset_ConsignmentClientEmailText = coalesce(ForeignAsset_ConsignmentClientEmailText, 'Please find attached the foreign assets received on your consignment, awaiting your decision.'),
@@ -27,129 +18,68 @@ UPDATE dbo.Config SET
     AssetEventFromDateTime = coalesce(AssetEventFromDateTime, date_trunc('day', localtimestamp) - interval '1 day'),
     AssetEventToDateTime = coalesce(AssetEventToDateTime, date_trunc('day', localtimestamp));
 
--- Silos/SalesOrderLine_ForeignAssetPendingSummaryList: per consignment client, its lines at the consignment
--- stage counted by status; HasConsignmentEmailNotSent / HasActiveForeignAssetRecipient select.
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "foreignassetpendingcount" integer, "consignmentdecisioninprogresscount" integer, "consignmentemailnotsentcount" integer, "consignmentemailsentcount" integer, "consignmentimportinprogresscount" integer, "hasconsignmentdecisioninprogress" boolean, "hasconsignmentemailnotsent" boolean, "hasconsignmentimportinprogress" boolean, "isimportable" boolean, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
-CREATE FUNCTION dbo.usp_GetSalesOrderLine_ForeignAssetPendingSummaryList(ConsignmentClientID integer DEFAULT NULL,
-        HasConsignmentEmailNotSent boolean DEFAULT NULL, HasActiveForeignAssetRecipient boolean DEFAULT NULL)
-RETURNS SETOF dbo.usp_getsalesorderline_foreignassetpendingsummarylist_row LANGUAGE sql STABLE AS $$
-    SELECT s.clientid, s.clientname, s.pending, s.deciding, s.emailnotsent, s.emailsent, s.importing, coalesce(s.hasdeciding, false),
-           s.emailnotsent > 0, s.importing > 0, s.emailsent > 0 AND s.importing = 0, NOT s.recipient, s.recipient
-    FROM (SELECT l.ConsignmentClientID AS clientid, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = l.ConsignmentClientID) AS clientname,
-                 count(*)::int AS pending, count(*) FILTER (WHERE l.ForeignAssetStatusID = 4)::int AS deciding,
-                 count(*) FILTER (WHERE l.ForeignAssetStatusID = 1)::int AS emailnotsent, count(*) FILTER (WHERE l.ForeignAssetStatusID = 2)::int AS emailsent,
-                 count(*) FILTER (WHERE l.ForeignAssetStatusID = 3)::int AS importing, bool_or(l.ForeignAssetStatusID = 4) AS hasdeciding,
-                 EXISTS (SELECT 1 FROM dbo.Contact k WHERE k.ClientID = l.ConsignmentClientID AND k.IsForeignAssetRecipient AND k.IsActive
-                         AND k.EmailAddress IS NOT NULL) AS recipient
+-- RepatAssetStatus names (the enum RepatAssetStatus), which the repatriation lists show.
+ALTER TABLE dbo.RepatAssetStatus ADD COLUMN IF NOT EXISTS RepatAssetStatusName text;
+INSERT INTO dbo.RepatAssetStatus (RepatAssetStatusID, RepatAssetStatusName)
+SELECT v.id, v.name
+FROM (VALUES (1, 'Suggested Owner Email Not Sent'), (2, 'Suggested Owner Email Sent'), (3, 'Suggested Owner Notification Expired'),
+             (4, 'All Owner Email Not Sent'), (5, 'All Owner Email Sent'), (6, 'All Owner Notification Expired'),
+             (7, 'Owner Decision In Progress'), (8, 'Owner Import In Progress'), (9, 'Approved For Destruction'),
+             (10, 'Approved For Dispatch'), (11, 'Dispatch Required')) AS v(id, name)
+WHERE NOT EXISTS (SELECT 1 FROM dbo.RepatAssetStatus s WHERE s.RepatAssetStatusID = v.id);
+
+-- Silos/SalesOrderLine_RepatSummaryList: per suggested (composite) owner, its repatriation lines counted by
+-- status; lines with no owner make the industry list's row. HasSuggestedOwnerEmailNotSent /
+-- HasActiveRepatAssetSuggestedOwnerRecipient select.
+CREATE TYPE dbo."usp_getsalesorderline_repatsummarylist_row" AS ("allownersemailnotsentcount" integer, "allownersemailsentcount" integer, "allownersnotificationexpiredcount" integer, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "compositeownerclientid" integer, "compositeownerclientname" text, "hasownerdecisioninprogress" boolean, "hasownerimportinprogress" boolean, "hassuggestedowneremailnotsent" boolean, "ownerdecisioninprogresscount" integer, "ownerimportinprogresscount" integer, "repatassetactionid" integer, "repatassetpendingcount" integer, "suggestedowneremailnotsentcount" integer, "suggestedowneremailsentcount" integer, "suggestedownernotificationexpiredcount" integer, "isnotindustrylist" boolean, "hasdispatchanddestruction" boolean, "dispatchrequiredcount" integer, "isimportable" boolean, "hasnoactiverepatassetsuggestedownerrecipient" boolean, "hasactiverepatassetsuggestedownerrecipient" boolean, "hasundorepatassetactionimportinprogress" boolean, "hasnoundorepatassetactionimportinprogress" boolean);
+CREATE FUNCTION dbo.usp_GetSalesOrderLine_RepatSummaryList(CompositeOwnerClientID integer DEFAULT NULL,
+        HasSuggestedOwnerEmailNotSent boolean DEFAULT NULL, HasActiveRepatAssetSuggestedOwnerRecipient boolean DEFAULT NULL)
+RETURNS SETOF dbo.usp_getsalesorderline_repatsummarylist_row LANGUAGE sql STABLE AS $$
+    SELECT s.n4, s.n5, s.n6, s.n9, s.n10, s.clientid, coalesce(s.clientname, 'Industry List'), s.n7 > 0, s.n8 > 0, s.n1 > 0, s.n7, s.n8,
+           NULL::integer, s.total, s.n1, s.n2, s.n3, s.clientid IS NOT NULL, s.n9 > 0 AND s.n10 > 0, s.n11, (s.n2 + s.n5) > 0 AND s.n8 = 0,
+           NOT s.recipient, s.recipient, false, true
+    FROM (SELECT l.CompositeOwnerClientID AS clientid, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = l.CompositeOwnerClientID) AS clientname,
+                 count(*)::int AS total,
+                 count(*) FILTER (WHERE l.RepatAssetStatusID = 1)::int AS n1, count(*) FILTER (WHERE l.RepatAssetStatusID = 2)::int AS n2,
+                 count(*) FILTER (WHERE l.RepatAssetStatusID = 3)::int AS n3, count(*) FILTER (WHERE l.RepatAssetStatusID = 4)::int AS n4,
+                 count(*) FILTER (WHERE l.RepatAssetStatusID = 5)::int AS n5, count(*) FILTER (WHERE l.RepatAssetStatusID = 6)::int AS n6,
+                 count(*) FILTER (WHERE l.RepatAssetStatusID = 7)::int AS n7, count(*) FILTER (WHERE l.RepatAssetStatusID = 8)::int AS n8,
+                 count(*) FILTER (WHERE l.RepatAssetStatusID = 9)::int AS n9, count(*) FILTER (WHERE l.RepatAssetStatusID = 10)::int AS n10,
+                 count(*) FILTER (WHERE l.RepatAssetStatusID = 11)::int AS n11,
+                 EXISTS (SELECT 1 FROM dbo.Contact k WHERE k.ClientID = l.CompositeOwnerClientID AND k.IsRepatAssetSuggestedOwnerRecipient
+                         AND k.IsActive AND k.EmailAddress IS NOT NULL) AS recipient
           FROM dbo.SalesOrderLine l
-          WHERE l.ForeignAssetStatusID BETWEEN 1 AND 4 AND ($1 IS NULL OR l.ConsignmentClientID = $1)
-          GROUP BY l.ConsignmentClientID) s
-    WHERE ($2 IS NULL OR (s.emailnotsent > 0) = $2) AND ($3 IS NULL OR s.recipient = $3)
+          WHERE l.RepatAssetStatusID IS NOT NULL AND ($1 IS NULL OR l.CompositeOwnerClientID = $1)
+          GROUP BY l.CompositeOwnerClientID) s
+    WHERE ($2 IS NULL OR (s.n1 > 0) = $2) AND ($3 IS NULL OR s.recipient = $3)
     ORDER BY s.clientname
 $$;
 
--- Silos/SalesOrderLine_ForeignAssetConsignmentClientEmailSent: the consignment client has been e-mailed the line.
-CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_ForeignAssetConsignmentClientEmailSent(SalesOrderLineID integer DEFAULT NULL)
+-- Silos/SalesOrderLine_RepatSuggestedOwnerEmailSent: the suggested owner has been e-mailed the line.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_RepatSuggestedOwnerEmailSent(SalesOrderLineID integer DEFAULT NULL)
 RETURNS void LANGUAGE sql AS $$
-    UPDATE dbo.SalesOrderLine l SET ForeignAssetConsignmentClientEmailSentDateTime = localtimestamp,
-           ForeignAssetStatusID = CASE WHEN l.ForeignAssetStatusID = 1 THEN 2 ELSE l.ForeignAssetStatusID END
+    UPDATE dbo.SalesOrderLine l SET RepatSuggestedOwnerEmailSentDateTime = localtimestamp,
+           RepatAssetStatusID = CASE WHEN l.RepatAssetStatusID = 1 THEN 2 ELSE l.RepatAssetStatusID END
     WHERE l.SalesOrderLineID = $1
 $$;
 
--- Silos/SalesOrderLine_ForeignAssetConfirmedSummaryList: per originator client, its lines at the originator
--- stage counted by status (expired: e-mailed longer than Config.ForeignAssetOriginatorMaxDays ago).
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" AS ("foreignassetconfirmedcount" integer, "originatorclientid" integer, "originatorclientname" text, "originatoremailnotsentcount" integer, "originatoremailsentcount" integer, "hasoriginatoremailnotsent" boolean, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "hasoriginatoremailsent" boolean, "originatordaysexpiredcount" integer, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
-CREATE FUNCTION dbo.usp_GetSalesOrderLine_ForeignAssetConfirmedSummaryList(OriginatorClientID integer DEFAULT NULL,
-        HasOriginatorEmailNotSent boolean DEFAULT NULL, HasActiveForeignAssetRecipient boolean DEFAULT NULL)
-RETURNS SETOF dbo.usp_getsalesorderline_foreignassetconfirmedsummarylist_row LANGUAGE sql STABLE AS $$
-    SELECT s.confirmed, s.clientid, s.clientname, s.emailnotsent, s.emailsent, s.emailnotsent > 0, s.destruction, s.dispatch,
-           s.emailsent > 0, s.expired, NOT s.recipient, s.recipient
-    FROM (SELECT l.OriginatorClientID AS clientid, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = l.OriginatorClientID) AS clientname,
-                 count(*)::int AS confirmed, count(*) FILTER (WHERE l.ForeignAssetStatusID = 5)::int AS emailnotsent,
-                 count(*) FILTER (WHERE l.ForeignAssetStatusID = 6)::int AS emailsent,
-                 count(*) FILTER (WHERE l.ForeignAssetStatusID = 8)::int AS destruction, count(*) FILTER (WHERE l.ForeignAssetStatusID = 9)::int AS dispatch,
-                 count(*) FILTER (WHERE l.ForeignAssetStatusID = 7 OR (l.ForeignAssetStatusID = 6 AND l.ForeignAssetOriginatorClientEmailSentDateTime
-                        < localtimestamp - make_interval(days => (SELECT coalesce(max(f.ForeignAssetOriginatorMaxDays), 0) FROM dbo.Config f))))::int AS expired,
-                 EXISTS (SELECT 1 FROM dbo.Contact k WHERE k.ClientID = l.OriginatorClientID AND k.IsForeignAssetRecipient AND k.IsActive
-                         AND k.EmailAddress IS NOT NULL) AS recipient
-          FROM dbo.SalesOrderLine l
-          WHERE l.ForeignAssetStatusID BETWEEN 5 AND 9 AND ($1 IS NULL OR l.OriginatorClientID = $1)
-          GROUP BY l.OriginatorClientID) s
-    WHERE ($2 IS NULL OR (s.emailnotsent > 0) = $2) AND ($3 IS NULL OR s.recipient = $3)
-    ORDER BY s.clientname
-$$;
-
--- Silos/SalesOrderLine_ForeignAssetOriginatorClientEmailSent: the originator client has been e-mailed the line.
-CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_ForeignAssetOriginatorClientEmailSent(SalesOrderLineID integer DEFAULT NULL)
-RETURNS void LANGUAGE sql AS $$
-    UPDATE dbo.SalesOrderLine l SET ForeignAssetOriginatorClientEmailSentDateTime = localtimestamp,
-           ForeignAssetStatusID = CASE WHEN l.ForeignAssetStatusID = 5 THEN 6 ELSE l.ForeignAssetStatusID END
-    WHERE l.SalesOrderLineID = $1
-$$;
-
--- Silos/ForeignAsset_ConsignmentRecipientList and _OriginatorRecipientList: the client's active foreign-asset
--- recipient contacts (external), and the Config.ForeignAssetCCEmailAddress copy (internal); IsExternal: the external only.
-CREATE FUNCTION dbo.fn_ForeignAssetRecipients(ClientID integer)
-RETURNS TABLE (clientid integer, displayname text, emailaddress text, isbcc boolean, iscc boolean, isexternal boolean) LANGUAGE sql STABLE AS $$
-    SELECT k.ClientID, coalesce(k.ContactName, trim(coalesce(k.FirstName, '') || ' ' || coalesce(k.LastName, ''))), k.EmailAddress,
-           false, coalesce(k.IsCC, false), true
-    FROM dbo.Contact k WHERE k.ClientID = $1 AND k.IsForeignAssetRecipient AND k.IsActive AND k.EmailAddress IS NOT NULL
+-- Silos/RepatAsset_SuggestedOwnerRecipientList: the owner's active suggested-owner recipient contacts
+-- (external), and the Config.RepatAssetCCEmailAddress copy (internal); IsExternal: the external only.
+CREATE TYPE dbo."usp_getrepatasset_suggestedownerrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "suggestedownerclientid" integer, "isexternal" boolean);
+CREATE FUNCTION dbo.usp_GetRepatAsset_SuggestedOwnerRecipientList(SuggestedOwnerClientID integer DEFAULT NULL, IsExternal boolean DEFAULT NULL)
+RETURNS SETOF dbo.usp_getrepatasset_suggestedownerrecipientlist_row LANGUAGE sql STABLE AS $$
+    SELECT coalesce(k.ContactName, trim(coalesce(k.FirstName, '') || ' ' || coalesce(k.LastName, ''))), k.EmailAddress, false,
+           coalesce(k.IsCC, false), k.ClientID, true
+    FROM dbo.Contact k WHERE k.ClientID = $1 AND k.IsRepatAssetSuggestedOwnerRecipient AND k.IsActive AND k.EmailAddress IS NOT NULL
     UNION ALL
-    SELECT $1, f.ForeignAssetCCEmailAddress, f.ForeignAssetCCEmailAddress, false, true, false
-    FROM dbo.Config f WHERE f.ForeignAssetCCEmailAddress IS NOT NULL
+    SELECT f.RepatAssetCCEmailAddress, f.RepatAssetCCEmailAddress, false, true, $1, false
+    FROM dbo.Config f WHERE f.RepatAssetCCEmailAddress IS NOT NULL AND NOT coalesce($2, false)
 $$;
 
-CREATE TYPE dbo."usp_getforeignasset_consignmentrecipientlist_row" AS ("consignmentclientid" integer, "displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "isexternal" boolean);
-CREATE FUNCTION dbo.usp_GetForeignAsset_ConsignmentRecipientList(ConsignmentClientID integer DEFAULT NULL, IsExternal boolean DEFAULT NULL)
-RETURNS SETOF dbo.usp_getforeignasset_consignmentrecipientlist_row LANGUAGE sql STABLE AS $$
-    SELECT r.clientid, r.displayname, r.emailaddress, r.isbcc, r.iscc, r.isexternal FROM dbo.fn_ForeignAssetRecipients($1) r
-    WHERE NOT coalesce($2, false) OR r.isexternal
-$$;
-
-CREATE TYPE dbo."usp_getforeignasset_originatorrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "originatorclientid" integer, "isexternal" boolean);
-CREATE FUNCTION dbo.usp_GetForeignAsset_OriginatorRecipientList(OriginatorClientID integer DEFAULT NULL, IsExternal boolean DEFAULT NULL)
-RETURNS SETOF dbo.usp_getforeignasset_originatorrecipientlist_row LANGUAGE sql STABLE AS $$
-    SELECT r.displayname, r.emailaddress, r.isbcc, r.iscc, r.clientid, r.isexternal FROM dbo.fn_ForeignAssetRecipients($1) r
-    WHERE NOT coalesce($2, false) OR r.isexternal
-$$;
-
--- Silos/SalesOrderLine_ForeignAssetPendingList: the lines at the consignment client's stage (ForeignAssetStatus 1 to 4)
--- unless a status is asked for.
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendinglist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "foreignassetconsignmentclientemailsentdatetime" timestamp, "foreignassetstatusname" text, "labelclientname" text, "locationname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "salesorderlineid" integer, "salesorderno" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendinglist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendinglist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."badgeclientname",
-           t."compositedeliverydate",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."foreignassetconsignmentclientemailsentdatetime",
-           (SELECT x."foreignassetstatusname" FROM dbo."foreignassetstatus" x WHERE x."foreignassetstatusid" = t."foreignassetstatusid"),
-           t."labelclientname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."manufacturername",
-           t."manufacturerserialno",
-           t."manufactureyear",
-           t."moduleserialno",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."salesorderlineid",
-           t."salesorderno"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."consignmentclientid" = $3)
-      AND ($4 IS NULL OR t."locationid" = $4)
-      AND ($5 IS NULL OR t."salesorderid" = $5)
-      AND (CASE WHEN $6 IS NULL THEN t."foreignassetstatusid" BETWEEN 1 AND 4 ELSE t."foreignassetstatusid" = $6 END)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_ForeignAssetConfirmedList: the lines the consignment client confirmed, at the originator's
--- stage (ForeignAssetStatus 5 to 9) unless a status is asked for, of the originator client given.
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "labelclientname" text, "locationid" integer, "manufacturername" text, "originatorclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "manufactureyear" integer, "salesorderno" integer, "foreignassetstatusid" integer, "foreignassetstatusname" text, "destructionapproveddatetime" timestamp, "dispatchapproveddatetime" timestamp, "foreignassetoriginatorclientemailsentdatetime" timestamp, "moduleserialno" text, "manufacturerserialno" text, "originatorclientname" text, "locationname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetconfirmedlist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE sql STABLE AS $$
+-- Silos/SalesOrderLine_RepatList: the repatriation lines, of the status asked for.
+CREATE TYPE dbo."usp_getsalesorderline_repatlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "compositeownerclientid" integer, "consignmentclientname" text, "labelclientname" text, "locationid" integer, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "repatassetstatusid" integer, "repatassetstatusname" text, "repatsuggestedowneremailsentdatetime" timestamp, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "destructionapproveddatetime" timestamp, "dispatchapproveddatetime" timestamp, "repatallowneremailsentdatetime" timestamp, "compositeownerclientname" text, "consignmentclientid" integer, "dispatchorderid" integer, "hasdispatchorderid" integer, "locationname" text, "modelgroupid" integer, "modelgroupname" text, "returnreasonid" integer, "returnreasonname" text, "handlingunitstocklocationname" text, "stocklocationname" text, "stocklocationstocklocationname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatlist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "repatassetstatusid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "destructionapprovedfromdate" date DEFAULT NULL, "destructionapprovedtodate" date DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatlist_row" LANGUAGE sql STABLE AS $$
     SELECT t."assetid",
            t."assetmodelname",
            t."assetserialno",
@@ -157,34 +87,49 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE
            t."assettypename",
            t."badgeclientname",
            t."compositedeliverydate",
-           t."consignmentclientid",
+           t."compositeownerclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."labelclientname",
            t."locationid",
            t."manufacturername",
-           t."originatorclientid",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."repatassetstatusid",
+           (SELECT x."repatassetstatusname" FROM dbo."repatassetstatus" x WHERE x."repatassetstatusid" = t."repatassetstatusid"),
+           t."repatsuggestedowneremailsentdatetime",
            t."salesorderid",
            t."salesorderlineid",
-           t."trafficlightid",
-           t."manufactureyear",
            t."salesorderno",
-           t."foreignassetstatusid",
-           (SELECT x."foreignassetstatusname" FROM dbo."foreignassetstatus" x WHERE x."foreignassetstatusid" = t."foreignassetstatusid"),
+           t."trafficlightid",
            t."destructionapproveddatetime",
            t."dispatchapproveddatetime",
-           t."foreignassetoriginatorclientemailsentdatetime",
-           t."moduleserialno",
-           t."manufacturerserialno",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid")
+           t."repatallowneremailsentdatetime",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."consignmentclientid",
+           t."dispatchorderid",
+           t."hasdispatchorderid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."modelgroupid",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."handlingunitstocklocationname",
+           t."stocklocationname",
+           t."stocklocationstocklocationname"
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
       AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."consignmentclientid" = $3)
+      AND ($3 IS NULL OR t."compositeownerclientid" = $3)
       AND ($4 IS NULL OR t."locationid" = $4)
-      AND ($5 IS NULL OR t."originatorclientid" = $5)
+      AND ($5 IS NULL OR t."repatassetstatusid" = $5)
       AND ($6 IS NULL OR t."salesorderid" = $6)
-      AND (CASE WHEN $7 IS NULL THEN t."foreignassetstatusid" BETWEEN 5 AND 9 ELSE t."foreignassetstatusid" = $7 END)
+      AND ($7 IS NULL OR t."consignmentclientid" = $7)
+      AND ($8 IS NULL OR t."modelgroupid" = $8)
+      AND ($9 IS NULL OR t."returnreasonid" = $9)
+      AND ($10 IS NULL OR t."destructionapproveddate" >= $10)
+      AND ($11 IS NULL OR t."destructionapproveddate"::date <= $11::date)
     ORDER BY t."salesorderlineid"
 $$;
 
