@@ -2106,18 +2106,6 @@ RETURNS SETOF dbo."usp_getclientasset_torvino_importcount_row" LANGUAGE sql STAB
     ORDER BY t."clientassetid"
 $$;
 
--- Silos/ClientAsset_ValbeTro_ImportCount
-CREATE TYPE dbo."usp_getclientasset_valbetro_importcount_row" AS ("addcount" integer, "invalidcount" integer, "updatecount" integer, "deletecount" integer);
-CREATE FUNCTION dbo."usp_getclientasset_valbetro_importcount"()
-RETURNS SETOF dbo."usp_getclientasset_valbetro_importcount_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addcount",
-           t."invalidcount",
-           t."updatecount",
-           t."deletecount"
-    FROM dbo."clientasset" t
-    ORDER BY t."clientassetid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientAssetImport
 -- ----------------------------------------------------------------------------------------------------
@@ -2181,30 +2169,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_TorviNo_Validate', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_ValbeTro_Commit
-CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_commit"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_ValbeTro_Commit', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_ValbeTro_Delete
-CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_delete"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_ValbeTro_Delete', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_ValbeTro_Validate
-CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_validate"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_ValbeTro_Validate', NULL, NULL);
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
@@ -2444,19 +2408,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_CalcTotals', "usp_processclientinvoice_calctotals"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL') || ', ' || '@IsUpdated=' || coalesce($2::text, 'NULL') || ', ' || '@IsOvernight=' || coalesce($3::text, 'NULL') || ', ' || '@WebUID=' || coalesce($4::text, 'NULL'));
 END $$;
 
--- Silos/ClientInvoice_EmailList
-CREATE TYPE dbo."usp_getclientinvoice_emaillist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "invoiceref" text, "isemailinvoice" boolean);
-CREATE FUNCTION dbo."usp_getclientinvoice_emaillist"()
-RETURNS SETOF dbo."usp_getclientinvoice_emaillist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientinvoiceid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."invoiceref",
-           t."isemailinvoice"
-    FROM dbo."clientinvoice" t
-    ORDER BY t."clientinvoiceid"
-$$;
-
 -- Silos/ClientInvoice_InvoiceCancelled
 CREATE FUNCTION dbo."usp_processclientinvoice_invoicecancelled"("clientinvoiceid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -2471,14 +2422,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_InvoiceConfirmed', "usp_processclientinvoice_invoiceconfirmed"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_InvoiceSent
-CREATE FUNCTION dbo."usp_processclientinvoice_invoicesent"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_InvoiceSent', "usp_processclientinvoice_invoicesent"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
 END $$;
 
 -- Silos/ClientInvoice_InvoiceWebList
@@ -2496,48 +2439,6 @@ RETURNS SETOF dbo."usp_getclientinvoice_invoiceweblist_row" LANGUAGE sql STABLE 
            t."trafficlightid"
     FROM dbo."clientinvoice" t
     WHERE ($3 IS NULL OR t."clientid" = $3)
-    ORDER BY t."clientinvoiceid"
-$$;
-
--- Silos/ClientInvoice_List
-CREATE TYPE dbo."usp_getclientinvoice_list_row" AS ("clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "fromdate" date, "invoicedate" date, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypeid" integer, "invoicetypename" text, "salesorderid" integer, "salesorderno" integer, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer, "clientinvoicegroupname" text, "invoiceref" text, "hasassetactivity" boolean, "hasassetstorage" boolean, "hascostplustransport" boolean, "hasmonthlyfee" boolean, "haspalletstorage" boolean, "accountmanageremailaddress" text, "accountmanageruserdisplayname" text, "hastonnedestroyed" boolean, "filterinvoicestatusid" integer, "totalpriceexcvat" numeric, "isemailinvoice" boolean);
-CREATE FUNCTION dbo."usp_getclientinvoice_list"("invoicedatefrom" date DEFAULT NULL, "invoicedateto" date DEFAULT NULL, "statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "invoiceref" text DEFAULT NULL, "filterinvoicestatusid" integer DEFAULT NULL, "invoicefromdate" date DEFAULT NULL, "invoicetodate" date DEFAULT NULL, "divisionid" integer DEFAULT NULL, "clientcostcentreid" integer DEFAULT NULL, "notinclientinvoicefiletypeid" integer DEFAULT NULL, "clientinvoicefiletypeid" integer DEFAULT NULL, "filterlist" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientinvoicegroupid",
-           t."clientinvoicegrouptypeid",
-           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
-           t."clientinvoiceid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."fromdate",
-           t."invoicedate",
-           t."invoicefrequencyname",
-           t."invoicestatusname",
-           t."invoicetypeid",
-           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
-           t."salesorderid",
-           t."salesorderno",
-           t."statementdate",
-           t."statementversionno",
-           t."todate",
-           t."trafficlightid",
-           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
-           t."invoiceref",
-           t."hasassetactivity",
-           t."hasassetstorage",
-           t."hascostplustransport",
-           t."hasmonthlyfee",
-           t."haspalletstorage",
-           t."accountmanageremailaddress",
-           t."accountmanageruserdisplayname",
-           t."hastonnedestroyed",
-           t."filterinvoicestatusid",
-           t."totalpriceexcvat",
-           t."isemailinvoice"
-    FROM dbo."clientinvoice" t
-    WHERE ($5 IS NULL OR t."clientid" = $5)
-      AND ($6 IS NULL OR t."clientinvoicegroupid" = $6)
-      AND ($9 IS NULL OR t."salesorderid" = $9)
     ORDER BY t."clientinvoiceid"
 $$;
 
@@ -3267,25 +3168,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_Refresh', NULL, NULL);
 END $$;
-
--- Silos/ClientInvoiceLine_ReportList
-CREATE TYPE dbo."usp_getclientinvoiceline_reportlist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "invoicelinetypename" text, "locationname" text, "processeddatetime" timestamp, "returnreasonname" text, "trackingcode" text, "consignmentclientname" text, "thnreportmodelgroupname" text);
-CREATE FUNCTION dbo."usp_getclientinvoiceline_reportlist"("processeddate" date DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoiceline_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."compositeownerclientname",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."locationname",
-           t."processeddatetime",
-           t."returnreasonname",
-           t."trackingcode",
-           t."consignmentclientname",
-           t."thnreportmodelgroupname"
-    FROM dbo."clientinvoiceline" t
-    ORDER BY t."clientinvoicelineid"
-$$;
 
 -- Silos/ClientInvoiceLine_Summary
 CREATE TYPE dbo."usp_getclientinvoiceline_summary_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientprice" numeric, "clientpriceid" integer, "clientpriceref" text, "hasclientprice" boolean, "hasclientpriceorfutureprocesseddate" boolean, "hasnoclientprice" boolean, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "processeddate" date, "smartmetergroupid" integer, "smartmetergroupname" text, "trafficlightid" integer, "clientinvoiceid" integer, "markuppercent" numeric, "invoiceref" text, "totalpriceexcvat" numeric, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text);
@@ -4127,14 +4009,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConfig_IsSecurityRefresh', NULL, NULL);
 END $$;
 
--- Silos/Config_IsWebsiteActionNotification
-CREATE FUNCTION dbo."usp_processconfig_iswebsiteactionnotification"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConfig_IsWebsiteActionNotification', NULL, NULL);
-END $$;
-
 -- Silos/Config_MainStatus
 CREATE TYPE dbo."usp_system_getconfig_mainstatus_row" AS ("buildversion" integer, "dbuserid" integer, "deploymentdatetime" timestamp, "forcedlogoutdatetime" timestamp, "iscompositeactive" boolean, "isdeploymentinprogress" boolean, "logoutnotes" text, "majorversion" integer, "minorversion" integer);
 CREATE FUNCTION dbo."usp_system_getconfig_mainstatus"("dbuserid" integer DEFAULT NULL)
@@ -4292,19 +4166,6 @@ BEGIN
     DELETE FROM dbo."contact" t WHERE t."contactid" = $1;
 END $$;
 
--- Silos/Contact_InvoiceRecipientList
-CREATE TYPE dbo."usp_getcontact_invoicerecipientlist_row" AS ("clientid" integer, "contactname" text, "emailaddress" text, "iscc" boolean);
-CREATE FUNCTION dbo."usp_getcontact_invoicerecipientlist"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getcontact_invoicerecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."contactname",
-           t."emailaddress",
-           t."iscc"
-    FROM dbo."contact" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."contactid"
-$$;
-
 -- Silos/Contact_List
 CREATE TYPE dbo."usp_getcontact_list_row" AS ("addressid" integer, "clientid" integer, "contactid" integer, "department" text, "emailaddress" text, "faxno" text, "firstname" text, "isactive" boolean, "iskeycontact" boolean, "lastname" text, "mobilephone" text, "notes" text, "officephone" text, "position" text, "shortaddress" text, "titleid" integer, "contactname" text, "shortnotes" text, "isweee" boolean, "isrepatassetallownerrecipient" boolean, "isconsignmentsummaryrecipient" boolean, "isforeignassetrecipient" boolean, "isrepatassetsuggestedownerrecipient" boolean, "isinvoicerecipient" boolean, "isstatementapprovalrecipient" boolean);
 CREATE FUNCTION dbo."usp_getcontact_list"("clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
@@ -4366,20 +4227,6 @@ RETURNS SETOF dbo."usp_getcontact_simplelist_row" LANGUAGE sql STABLE AS $$
     WHERE (NOT coalesce($1, false) OR t."isactive")
       AND (NOT coalesce($2, false) OR t."isstatementapprovalrecipient")
       AND ($3 IS NULL OR t."clientid" = $3)
-    ORDER BY t."contactid"
-$$;
-
--- Silos/Contact_StatementApprovalContactList
-CREATE TYPE dbo."usp_getcontact_statementapprovalcontactlist_row" AS ("clientid" integer, "contactname" text, "emailaddress" text, "iscc" boolean, "isstatementapprovalexceeded" boolean);
-CREATE FUNCTION dbo."usp_getcontact_statementapprovalcontactlist"("clientid" integer DEFAULT NULL, "isstatementapprovalexceeded" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getcontact_statementapprovalcontactlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."contactname",
-           t."emailaddress",
-           t."iscc",
-           t."isstatementapprovalexceeded"
-    FROM dbo."contact" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
     ORDER BY t."contactid"
 $$;
 
@@ -10794,17 +10641,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_validimport_row" LANGUAGE sql STABLE AS
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_Validate
-CREATE TYPE dbo."usp_getsalesorderline_validate_row" AS ("assetserialno" text, "recordstatus" text, "isuservisible" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline_validate"("isuservisible" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_validate_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."recordstatus",
-           t."isuservisible"
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_WebAuditTrail
 CREATE TYPE dbo."usp_getsalesorderline_webaudittrail_row" AS ("assetid" integer, "auditdatetime" timestamp, "auditname" text, "clientid" integer, "destroyeddate" date, "destructioncertificatenotext" text, "filereffullname" text, "filerefid" integer, "hasdestructioncertificateid" integer, "hasfile" boolean, "notes" text, "salesorderlinefileid" integer, "salesorderlineid" integer, "salesorderno" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_webaudittrail"("assetid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
@@ -12892,16 +12728,6 @@ RETURNS SETOF dbo."usp_getstocklocation_summary_row" LANGUAGE sql STABLE AS $$
            t."stockcagenohandlingunitcount"
     FROM dbo."stocklocation" t
     WHERE ($1 IS NULL OR t."locationid" = $1)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_Validate
-CREATE TYPE dbo."usp_getstocklocation_validate_row" AS ("recordstatus" text, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_validate"()
-RETURNS SETOF dbo."usp_getstocklocation_validate_row" LANGUAGE sql STABLE AS $$
-    SELECT t."recordstatus",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
-    FROM dbo."stocklocation" t
     ORDER BY t."stocklocationid"
 $$;
 

@@ -1,0 +1,118 @@
+-- The invoice e-mail jobs' lists and "sent" marks (ClientInvoiceEmailer 12, the statement approval warning and
+-- exceeded emailers 768 and 769): each list selects what its name says, so a job sends each mail once.
+
+-- Silos/ClientInvoice_List: the invoices of the filters given. FilterInvoiceStatusID is a ClientInvoiceStatus: -1 all
+-- not cancelled, -2 all not complete (sent, confirmed or cancelled); Statement Approval Warning (5) and Exceeded (6)
+-- leave out the invoices already e-mailed about it (ClientInvoiceEmail type 1 and 2, as their e-mail jobs save).
+CREATE TYPE dbo."usp_getclientinvoice_list_row" AS ("clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "fromdate" date, "invoicedate" date, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypeid" integer, "invoicetypename" text, "salesorderid" integer, "salesorderno" integer, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer, "clientinvoicegroupname" text, "invoiceref" text, "hasassetactivity" boolean, "hasassetstorage" boolean, "hascostplustransport" boolean, "hasmonthlyfee" boolean, "haspalletstorage" boolean, "accountmanageremailaddress" text, "accountmanageruserdisplayname" text, "hastonnedestroyed" boolean, "filterinvoicestatusid" integer, "totalpriceexcvat" numeric, "isemailinvoice" boolean);
+CREATE FUNCTION dbo."usp_getclientinvoice_list"("invoicedatefrom" date DEFAULT NULL, "invoicedateto" date DEFAULT NULL, "statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "invoiceref" text DEFAULT NULL, "filterinvoicestatusid" integer DEFAULT NULL, "invoicefromdate" date DEFAULT NULL, "invoicetodate" date DEFAULT NULL, "divisionid" integer DEFAULT NULL, "clientcostcentreid" integer DEFAULT NULL, "notinclientinvoicefiletypeid" integer DEFAULT NULL, "clientinvoicefiletypeid" integer DEFAULT NULL, "filterlist" text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientinvoicegroupid",
+           t."clientinvoicegrouptypeid",
+           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
+           t."clientinvoiceid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
+           t."fromdate",
+           t."invoicedate",
+           t."invoicefrequencyname",
+           t."invoicestatusname",
+           t."invoicetypeid",
+           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
+           t."salesorderid",
+           t."salesorderno",
+           t."statementdate",
+           t."statementversionno",
+           t."todate",
+           t."trafficlightid",
+           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
+           t."invoiceref",
+           t."hasassetactivity",
+           t."hasassetstorage",
+           t."hascostplustransport",
+           t."hasmonthlyfee",
+           t."haspalletstorage",
+           t."accountmanageremailaddress",
+           t."accountmanageruserdisplayname",
+           t."hastonnedestroyed",
+           t."filterinvoicestatusid",
+           t."totalpriceexcvat",
+           t."isemailinvoice"
+    FROM dbo."clientinvoice" t
+    WHERE ($5 IS NULL OR t."clientid" = $5)
+      AND ($6 IS NULL OR t."clientinvoicegroupid" = $6)
+      AND ($9 IS NULL OR t."salesorderid" = $9)
+      AND ($1 IS NULL OR t."invoicedate" >= $1) AND ($2 IS NULL OR t."invoicedate" <= $2)
+      AND ($3 IS NULL OR t."statementdate" >= $3) AND ($4 IS NULL OR t."statementdate" <= $4)
+      AND ($7 IS NULL OR t."clientinvoicegrouptypeid" = $7) AND ($8 IS NULL OR t."invoicetypeid" = $8)
+      AND ($10 IS NULL OR t."invoiceref" ILIKE '%' || $10 || '%')
+      AND ($11 IS NULL OR CASE $11 WHEN -1 THEN t."invoicestatusid" IS DISTINCT FROM 13
+                                   WHEN -2 THEN t."invoicestatusid" IS NULL OR t."invoicestatusid" NOT IN (10, 12, 13)
+                                   ELSE t."invoicestatusid" = $11 END)
+      AND ($11 IS DISTINCT FROM 5 OR NOT EXISTS (SELECT 1 FROM dbo."clientinvoiceemail" e WHERE e."clientinvoiceid" = t."clientinvoiceid" AND e."clientinvoiceemailtypeid" = 1))
+      AND ($11 IS DISTINCT FROM 6 OR NOT EXISTS (SELECT 1 FROM dbo."clientinvoiceemail" e WHERE e."clientinvoiceid" = t."clientinvoiceid" AND e."clientinvoiceemailtypeid" = 2))
+    ORDER BY t."clientinvoiceid"
+$$;
+
+
+-- Silos/ClientInvoice_EmailList: the approved statements not yet sent as invoices.
+CREATE TYPE dbo."usp_getclientinvoice_emaillist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "invoiceref" text, "isemailinvoice" boolean);
+CREATE FUNCTION dbo.usp_GetClientInvoice_EmailList()
+RETURNS SETOF dbo.usp_getclientinvoice_emaillist_row LANGUAGE sql STABLE AS $$
+    SELECT t.ClientID, t.ClientInvoiceID, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = t.ClientID), t.InvoiceRef,
+           coalesce(t.IsEmailInvoice, false)
+    FROM dbo.ClientInvoice t
+    WHERE t.InvoiceStatusID = 7 AND NOT coalesce(t.IsInvoiceSent, false)
+    ORDER BY t.ClientInvoiceID
+$$;
+
+-- Silos/ClientInvoice_InvoiceSent: the invoice has gone (Invoice Sent, 10).
+CREATE FUNCTION dbo.usp_ProcessClientInvoice_InvoiceSent(ClientInvoiceID integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.ClientInvoice t SET IsInvoiceSent = true, InvoiceSentText = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
+           InvoiceStatusID = 10, FilterInvoiceStatusID = 10, InvoiceStatusName = 'Invoice Sent'
+    WHERE t.ClientInvoiceID = $1
+$$;
+
+-- Silos/Contact_InvoiceRecipientList: the client's active invoice recipient contacts.
+CREATE TYPE dbo."usp_getcontact_invoicerecipientlist_row" AS ("clientid" integer, "contactname" text, "emailaddress" text, "iscc" boolean);
+CREATE FUNCTION dbo.usp_GetContact_InvoiceRecipientList(ClientID integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getcontact_invoicerecipientlist_row LANGUAGE sql STABLE AS $$
+    SELECT k.ClientID, k.ContactName, k.EmailAddress, coalesce(k.IsCC, false)
+    FROM dbo.Contact k
+    WHERE ($1 IS NULL OR k.ClientID = $1) AND k.IsInvoiceRecipient AND k.IsActive AND k.EmailAddress IS NOT NULL
+    ORDER BY k.ContactID
+$$;
+
+-- Silos/Contact_StatementApprovalContactList: the client's active statement approval contacts; with
+-- IsStatementApprovalExceeded those for the exceeded e-mail, else those for the warning.
+CREATE TYPE dbo."usp_getcontact_statementapprovalcontactlist_row" AS ("clientid" integer, "contactname" text, "emailaddress" text, "iscc" boolean, "isstatementapprovalexceeded" boolean);
+CREATE FUNCTION dbo.usp_GetContact_StatementApprovalContactList(ClientID integer DEFAULT NULL, IsStatementApprovalExceeded boolean DEFAULT NULL)
+RETURNS SETOF dbo.usp_getcontact_statementapprovalcontactlist_row LANGUAGE sql STABLE AS $$
+    SELECT k.ClientID, k.ContactName, k.EmailAddress, coalesce(k.IsCC, false), coalesce(k.IsStatementApprovalExceeded, false)
+    FROM dbo.Contact k
+    WHERE ($1 IS NULL OR k.ClientID = $1) AND k.IsStatementApprovalRecipient AND k.IsActive AND k.EmailAddress IS NOT NULL
+      AND ($2 IS NULL OR coalesce(k.IsStatementApprovalExceeded, false) = $2)
+    ORDER BY k.ContactID
+$$;
+
+-- Silos/ClientInvoiceLine_ReportList (the Invoiceable Activity report): the invoice lines of the activity of a day.
+CREATE TYPE dbo."usp_getclientinvoiceline_reportlist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "invoicelinetypename" text, "locationname" text, "processeddatetime" timestamp, "returnreasonname" text, "trackingcode" text, "consignmentclientname" text, "thnreportmodelgroupname" text);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_reportlist"("processeddate" date DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."compositeownerclientname",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."locationname",
+           t."processeddatetime",
+           t."returnreasonname",
+           t."trackingcode",
+           t."consignmentclientname",
+           t."thnreportmodelgroupname"
+    FROM dbo."clientinvoiceline" t
+    WHERE $1 IS NULL OR coalesce(t."processeddatetime"::date, t."processeddate") = $1
+    ORDER BY t."clientinvoicelineid"
+$$;
+
