@@ -885,36 +885,6 @@ END $$;
 -- AssetEvent
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/AssetEvent
-CREATE TYPE dbo."usp_getassetevent_row" AS ("asseteventtypename" text, "assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "consignmentclientname" text, "dispatchloadnotext" text, "dispatchorderfullname" text, "dispatchtofulladdress" text, "locationname" text, "processeddatetime" timestamp, "returnreasonname" text, "thnreportmodelgroupname" text, "trackingcode" text);
-CREATE FUNCTION dbo."usp_getassetevent"()
-RETURNS SETOF dbo."usp_getassetevent_row" LANGUAGE sql STABLE AS $$
-    SELECT t."asseteventtypename",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."compositeownerclientname",
-           t."consignmentclientname",
-           t."dispatchloadnotext",
-           t."dispatchorderfullname",
-           t."dispatchtofulladdress",
-           t."locationname",
-           t."processeddatetime",
-           t."returnreasonname",
-           t."thnreportmodelgroupname",
-           t."trackingcode"
-    FROM dbo."assetevent" t
-    ORDER BY t."asseteventid"
-$$;
-
--- Silos/AssetEvent_Refresh
-CREATE FUNCTION dbo."usp_processassetevent_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetEvent_Refresh', NULL, NULL);
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetInstance
 -- ----------------------------------------------------------------------------------------------------
@@ -1853,21 +1823,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- CalcStockLocation
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/CalcStockLocation_StockAnalysis
-CREATE FUNCTION dbo."usp_getcalcstocklocation_stockanalysis"("consignmentclientid" integer DEFAULT NULL, "hasmixedstatus" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isalldestructionapproved" boolean DEFAULT NULL, "isalldispatchapproved" boolean DEFAULT NULL, "hasasset" boolean DEFAULT NULL)
-RETURNS SETOF dbo."calcstocklocation" LANGUAGE sql STABLE AS $$
-    SELECT t.* FROM dbo."calcstocklocation" t
-    ORDER BY t."calcstocklocationid"
-$$;
-
--- Silos/CalcStockLocation_StockAnalysisRefresh
-CREATE FUNCTION dbo."usp_processcalcstocklocation_stockanalysisrefresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessCalcStockLocation_StockAnalysisRefresh', NULL, NULL);
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- Client
@@ -3889,22 +3844,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- Config
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/Config_AssetEventFromDateTime
-CREATE FUNCTION dbo."usp_system_processconfig_asseteventfromdatetime"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_AssetEventFromDateTime', NULL, NULL);
-END $$;
-
--- Silos/Config_AssetEventToDateTime
-CREATE FUNCTION dbo."usp_system_processconfig_asseteventtodatetime"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_AssetEventToDateTime', NULL, NULL);
-END $$;
 
 -- Silos/Config_AzureLevelElevatedDateTime
 CREATE FUNCTION dbo."usp_system_processconfig_azurelevelelevateddatetime"()
@@ -12492,14 +12431,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE A
       AND (NOT coalesce($23, false) OR t."isstockcagerepatriation")
     ORDER BY t."stocklocationid"
 $$;
-
--- Silos/StockLocation_StockCageMixedAsset
-CREATE FUNCTION dbo."usp_processstocklocation_stockcagemixedasset"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_StockCageMixedAsset', NULL, NULL);
-END $$;
 
 -- Silos/StockLocation_StockCageMixedAssetList
 CREATE TYPE dbo."usp_getstocklocation_stockcagemixedassetlist_row" AS ("assetcount" integer, "filterassetserialno" text, "filterconsignmentclientid" integer, "filterdispatchorderid" integer, "filtersalesorderid" integer, "filterservicecontractid" integer, "hasmixedasset" boolean, "hasmixedassetmodel" boolean, "hasmixedassetstatus" boolean, "hasmixedassettype" boolean, "hasmixedconsignmentclient" boolean, "hasmixedservicecontract" boolean, "isselected" boolean, "layercount" integer, "locationid" integer, "stockcagestocklocationid" integer, "stocklocationname" text, "isinternal" boolean, "isnotinternal" boolean, "handlingunitstocklocationname" text, "stocktakeid" integer, "hasmixedfailurecategory" boolean, "hasmixedforeignasset" boolean, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "hasmixedownerclient" boolean, "hasmixedrepatriation" boolean);
