@@ -1585,14 +1585,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Add', NULL, '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@AssetCount=' || coalesce($2::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@LocationID=' || coalesce($4::text, 'NULL'));
 END $$;
 
--- Silos/AssetStorage_Auto
-CREATE FUNCTION dbo."usp_processassetstorage_auto"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Auto', NULL, NULL);
-END $$;
-
 -- Silos/AssetStorage_End
 CREATE FUNCTION dbo."usp_processassetstorage_end"("salesorderlineid" integer DEFAULT NULL, INOUT "assetcount" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -1625,14 +1617,6 @@ RETURNS SETOF dbo."usp_getassetstorage_list_row" LANGUAGE sql STABLE AS $$
     FROM dbo."assetstorage" t
     ORDER BY t."assetstorageid"
 $$;
-
--- Silos/AssetStorage_Overnight
-CREATE FUNCTION dbo."usp_processassetstorage_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Overnight', NULL, NULL);
-END $$;
 
 -- Silos/AssetStorage_ReportList
 CREATE TYPE dbo."usp_getassetstorage_reportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "salesorderno" integer, "servicecontractname" text, "storagedaycount" integer, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text);
@@ -2396,14 +2380,6 @@ RETURNS SETOF dbo."usp_getclientinvoice_invoiceweblist_row" LANGUAGE sql STABLE 
     WHERE ($3 IS NULL OR t."clientid" = $3)
     ORDER BY t."clientinvoiceid"
 $$;
-
--- Silos/ClientInvoice_Refresh
-CREATE FUNCTION dbo."usp_processclientinvoice_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_Refresh', NULL, NULL);
-END $$;
 
 -- Silos/ClientInvoice_Search
 CREATE TYPE dbo."usp_getclientinvoice_search_row" AS ("clientid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypename" text, "salesorderno" integer, "statementversionno" integer, "trafficlightid" integer, "invoiceref" text);
@@ -7740,22 +7716,6 @@ RETURNS SETOF dbo."usp_getsalesorder_originatorrecipientlist_row" LANGUAGE sql S
     ORDER BY t."salesorderid"
 $$;
 
--- Silos/SalesOrder_Overnight
-CREATE FUNCTION dbo."usp_processsalesorder_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Overnight', NULL, NULL);
-END $$;
-
--- Silos/SalesOrder_Refresh
-CREATE FUNCTION dbo."usp_processsalesorder_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Refresh', NULL, NULL);
-END $$;
-
 -- Silos/SalesOrder_RepatriationReportSent
 CREATE FUNCTION dbo."usp_processsalesorder_repatriationreportsent"("salesorderid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -8070,14 +8030,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetmatchtypeid_row" LANGUAGE sql STAB
       AND ($6 IS NULL OR upper(t."duplicatetext") = upper($6))
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_AssetReportStatusID
-CREATE FUNCTION dbo."usp_processsalesorderline_assetreportstatusid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_AssetReportStatusID', NULL, NULL);
-END $$;
 
 -- Silos/SalesOrderLine_AssetSerialNo
 CREATE FUNCTION dbo."usp_processsalesorderline_assetserialno"("assetid" integer DEFAULT NULL, "newassetserialno" text DEFAULT NULL, INOUT "salesorderlineid" integer DEFAULT NULL, "isignoreisinstock" boolean DEFAULT NULL)
@@ -9545,14 +9497,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_originalservicecontractlist_row" LANGUA
       AND ($6 IS NULL OR t."salesorderid" = $6)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_Overnight
-CREATE FUNCTION dbo."usp_processsalesorderline_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_Overnight', NULL, NULL);
-END $$;
 
 -- Silos/SalesOrderLine_ProcessingCheckInPhotoList
 CREATE TYPE dbo."usp_getsalesorderline_processingcheckinphotolist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkinphotodate" date, "consignmentclientid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "assetmatchtypename" text);
@@ -12194,14 +12138,6 @@ RETURNS SETOF dbo."usp_getstocklocation_label_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."stocklocationid" = $1)
     ORDER BY t."stocklocationid"
 $$;
-
--- Silos/StockLocation_Overnight
-CREATE FUNCTION dbo."usp_processstocklocation_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_Overnight', NULL, NULL);
-END $$;
 
 -- Silos/StockLocation_SimpleList
 CREATE TYPE dbo."usp_getstocklocation_simplelist_row" AS ("locationid" integer, "stocklocationid" integer, "salesorderid" integer, "isactive" boolean, "stocklocationname" text, "parentstocklocationname" text, "locationname" text, "stocklocationtypename" text, "parentparentstocklocationname" text, "stocklocationtypeid" integer, "isparenthandlingunit" boolean, "ishandlingunit" boolean, "isinternal" boolean, "ismoveable" boolean);
