@@ -556,36 +556,6 @@ END $$;
 -- AssetEvent
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/AssetEvent
-CREATE TYPE dbo."usp_getassetevent_row" AS ("asseteventtypename" text, "assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "consignmentclientname" text, "dispatchloadnotext" text, "dispatchorderfullname" text, "dispatchtofulladdress" text, "locationname" text, "processeddatetime" timestamp, "returnreasonname" text, "thnreportmodelgroupname" text, "trackingcode" text);
-CREATE FUNCTION dbo."usp_getassetevent"()
-RETURNS SETOF dbo."usp_getassetevent_row" LANGUAGE sql STABLE AS $$
-    SELECT t."asseteventtypename",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."compositeownerclientname",
-           t."consignmentclientname",
-           t."dispatchloadnotext",
-           t."dispatchorderfullname",
-           t."dispatchtofulladdress",
-           t."locationname",
-           t."processeddatetime",
-           t."returnreasonname",
-           t."thnreportmodelgroupname",
-           t."trackingcode"
-    FROM dbo."assetevent" t
-    ORDER BY t."asseteventid"
-$$;
-
--- Silos/AssetEvent_Refresh
-CREATE FUNCTION dbo."usp_processassetevent_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetEvent_Refresh', NULL, NULL);
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetInstance
 -- ----------------------------------------------------------------------------------------------------
@@ -1183,22 +1153,6 @@ BEGIN
     DELETE FROM dbo."assetstorage" t WHERE t."assetstorageid" = $1;
 END $$;
 
--- Silos/AssetStorage_Auto
-CREATE FUNCTION dbo."usp_processassetstorage_auto"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Auto', NULL, NULL);
-END $$;
-
--- Silos/AssetStorage_Overnight
-CREATE FUNCTION dbo."usp_processassetstorage_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStorage_Overnight', NULL, NULL);
-END $$;
-
 -- Silos/AssetStorage_ReportList
 CREATE TYPE dbo."usp_getassetstorage_reportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "salesorderno" integer, "servicecontractname" text, "storagedaycount" integer, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text);
 CREATE FUNCTION dbo."usp_getassetstorage_reportlist"("fromdate" date DEFAULT NULL, "todate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
@@ -1366,21 +1320,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- CalcStockLocation
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/CalcStockLocation_StockAnalysis
-CREATE FUNCTION dbo."usp_getcalcstocklocation_stockanalysis"("consignmentclientid" integer DEFAULT NULL, "hasmixedstatus" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationstocklocationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isalldestructionapproved" boolean DEFAULT NULL, "isalldispatchapproved" boolean DEFAULT NULL, "hasasset" boolean DEFAULT NULL)
-RETURNS SETOF dbo."calcstocklocation" LANGUAGE sql STABLE AS $$
-    SELECT t.* FROM dbo."calcstocklocation" t
-    ORDER BY t."calcstocklocationid"
-$$;
-
--- Silos/CalcStockLocation_StockAnalysisRefresh
-CREATE FUNCTION dbo."usp_processcalcstocklocation_stockanalysisrefresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessCalcStockLocation_StockAnalysisRefresh', NULL, NULL);
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- Client
@@ -1581,45 +1520,9 @@ RETURNS SETOF dbo."usp_getclientasset_torvino_importcount_row" LANGUAGE sql STAB
     ORDER BY t."clientassetid"
 $$;
 
--- Silos/ClientAsset_ValbeTro_ImportCount
-CREATE TYPE dbo."usp_getclientasset_valbetro_importcount_row" AS ("addcount" integer, "invalidcount" integer, "updatecount" integer, "deletecount" integer);
-CREATE FUNCTION dbo."usp_getclientasset_valbetro_importcount"()
-RETURNS SETOF dbo."usp_getclientasset_valbetro_importcount_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addcount",
-           t."invalidcount",
-           t."updatecount",
-           t."deletecount"
-    FROM dbo."clientasset" t
-    ORDER BY t."clientassetid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientAssetImport
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientAssetImport_ValbeTro_Commit
-CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_commit"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_ValbeTro_Commit', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_ValbeTro_Delete
-CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_delete"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_ValbeTro_Delete', NULL, NULL);
-END $$;
-
--- Silos/ClientAssetImport_ValbeTro_Validate
-CREATE FUNCTION dbo."usp_processclientassetimport_valbetro_validate"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientAssetImport_ValbeTro_Validate', NULL, NULL);
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientAssetModel
@@ -1799,19 +1702,6 @@ BEGIN
     DELETE FROM dbo."clientinvoice" t WHERE t."clientinvoiceid" = $1;
 END $$;
 
--- Silos/ClientInvoice_EmailList
-CREATE TYPE dbo."usp_getclientinvoice_emaillist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "invoiceref" text, "isemailinvoice" boolean);
-CREATE FUNCTION dbo."usp_getclientinvoice_emaillist"()
-RETURNS SETOF dbo."usp_getclientinvoice_emaillist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientinvoiceid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."invoiceref",
-           t."isemailinvoice"
-    FROM dbo."clientinvoice" t
-    ORDER BY t."clientinvoiceid"
-$$;
-
 -- Silos/ClientInvoice_InvoiceCancelled
 CREATE FUNCTION dbo."usp_processclientinvoice_invoicecancelled"("clientinvoiceid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -1826,14 +1716,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_InvoiceConfirmed', "usp_processclientinvoice_invoiceconfirmed"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/ClientInvoice_InvoiceSent
-CREATE FUNCTION dbo."usp_processclientinvoice_invoicesent"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_InvoiceSent', "usp_processclientinvoice_invoicesent"."clientinvoiceid", '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
 END $$;
 
 -- Silos/ClientInvoice_InvoiceWebList
@@ -1853,56 +1735,6 @@ RETURNS SETOF dbo."usp_getclientinvoice_invoiceweblist_row" LANGUAGE sql STABLE 
     WHERE ($3 IS NULL OR t."clientid" = $3)
     ORDER BY t."clientinvoiceid"
 $$;
-
--- Silos/ClientInvoice_List
-CREATE TYPE dbo."usp_getclientinvoice_list_row" AS ("clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "fromdate" date, "invoicedate" date, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypeid" integer, "invoicetypename" text, "salesorderid" integer, "salesorderno" integer, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer, "clientinvoicegroupname" text, "invoiceref" text, "hasassetactivity" boolean, "hasassetstorage" boolean, "hascostplustransport" boolean, "hasmonthlyfee" boolean, "haspalletstorage" boolean, "accountmanageremailaddress" text, "accountmanageruserdisplayname" text, "hastonnedestroyed" boolean, "filterinvoicestatusid" integer, "totalpriceexcvat" numeric, "isemailinvoice" boolean);
-CREATE FUNCTION dbo."usp_getclientinvoice_list"("invoicedatefrom" date DEFAULT NULL, "invoicedateto" date DEFAULT NULL, "statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "invoiceref" text DEFAULT NULL, "filterinvoicestatusid" integer DEFAULT NULL, "invoicefromdate" date DEFAULT NULL, "invoicetodate" date DEFAULT NULL, "divisionid" integer DEFAULT NULL, "clientcostcentreid" integer DEFAULT NULL, "notinclientinvoicefiletypeid" integer DEFAULT NULL, "clientinvoicefiletypeid" integer DEFAULT NULL, "filterlist" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientinvoicegroupid",
-           t."clientinvoicegrouptypeid",
-           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
-           t."clientinvoiceid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."fromdate",
-           t."invoicedate",
-           t."invoicefrequencyname",
-           t."invoicestatusname",
-           t."invoicetypeid",
-           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
-           t."salesorderid",
-           t."salesorderno",
-           t."statementdate",
-           t."statementversionno",
-           t."todate",
-           t."trafficlightid",
-           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
-           t."invoiceref",
-           t."hasassetactivity",
-           t."hasassetstorage",
-           t."hascostplustransport",
-           t."hasmonthlyfee",
-           t."haspalletstorage",
-           t."accountmanageremailaddress",
-           t."accountmanageruserdisplayname",
-           t."hastonnedestroyed",
-           t."filterinvoicestatusid",
-           t."totalpriceexcvat",
-           t."isemailinvoice"
-    FROM dbo."clientinvoice" t
-    WHERE ($5 IS NULL OR t."clientid" = $5)
-      AND ($6 IS NULL OR t."clientinvoicegroupid" = $6)
-      AND ($9 IS NULL OR t."salesorderid" = $9)
-    ORDER BY t."clientinvoiceid"
-$$;
-
--- Silos/ClientInvoice_Refresh
-CREATE FUNCTION dbo."usp_processclientinvoice_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoice_Refresh', NULL, NULL);
-END $$;
 
 -- Silos/ClientInvoice_Search
 CREATE TYPE dbo."usp_getclientinvoice_search_row" AS ("clientid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypename" text, "salesorderno" integer, "statementversionno" integer, "trafficlightid" integer, "invoiceref" text);
@@ -2432,25 +2264,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_Refresh', NULL, NULL);
 END $$;
-
--- Silos/ClientInvoiceLine_ReportList
-CREATE TYPE dbo."usp_getclientinvoiceline_reportlist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "invoicelinetypename" text, "locationname" text, "processeddatetime" timestamp, "returnreasonname" text, "trackingcode" text, "consignmentclientname" text, "thnreportmodelgroupname" text);
-CREATE FUNCTION dbo."usp_getclientinvoiceline_reportlist"("processeddate" date DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoiceline_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."compositeownerclientname",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."locationname",
-           t."processeddatetime",
-           t."returnreasonname",
-           t."trackingcode",
-           t."consignmentclientname",
-           t."thnreportmodelgroupname"
-    FROM dbo."clientinvoiceline" t
-    ORDER BY t."clientinvoicelineid"
-$$;
 
 -- Silos/ClientInvoiceLine_Summary
 CREATE TYPE dbo."usp_getclientinvoiceline_summary_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientprice" numeric, "clientpriceid" integer, "clientpriceref" text, "hasclientprice" boolean, "hasclientpriceorfutureprocesseddate" boolean, "hasnoclientprice" boolean, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "processeddate" date, "smartmetergroupid" integer, "smartmetergroupname" text, "trafficlightid" integer, "clientinvoiceid" integer, "markuppercent" numeric, "invoiceref" text, "totalpriceexcvat" numeric, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text);
@@ -3016,14 +2829,6 @@ $$;
 -- Config
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/Config_AssetEventFromDateTime
-CREATE FUNCTION dbo."usp_system_processconfig_asseteventfromdatetime"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_AssetEventFromDateTime', NULL, NULL);
-END $$;
-
 -- Silos/Config_AzureLevelElevatedDateTime
 CREATE FUNCTION dbo."usp_system_processconfig_azurelevelelevateddatetime"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -3067,14 +2872,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConfig_IsSecurityRefresh', NULL, NULL);
-END $$;
-
--- Silos/Config_IsWebsiteActionNotification
-CREATE FUNCTION dbo."usp_processconfig_iswebsiteactionnotification"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConfig_IsWebsiteActionNotification', NULL, NULL);
 END $$;
 
 -- Silos/Config_MainStatus
@@ -3234,19 +3031,6 @@ BEGIN
     DELETE FROM dbo."contact" t WHERE t."contactid" = $1;
 END $$;
 
--- Silos/Contact_InvoiceRecipientList
-CREATE TYPE dbo."usp_getcontact_invoicerecipientlist_row" AS ("clientid" integer, "contactname" text, "emailaddress" text, "iscc" boolean);
-CREATE FUNCTION dbo."usp_getcontact_invoicerecipientlist"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getcontact_invoicerecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."contactname",
-           t."emailaddress",
-           t."iscc"
-    FROM dbo."contact" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."contactid"
-$$;
-
 -- Silos/Contact_List
 CREATE TYPE dbo."usp_getcontact_list_row" AS ("addressid" integer, "clientid" integer, "contactid" integer, "department" text, "emailaddress" text, "faxno" text, "firstname" text, "isactive" boolean, "iskeycontact" boolean, "lastname" text, "mobilephone" text, "notes" text, "officephone" text, "position" text, "shortaddress" text, "titleid" integer, "contactname" text, "shortnotes" text, "isweee" boolean, "isrepatassetallownerrecipient" boolean, "isconsignmentsummaryrecipient" boolean, "isforeignassetrecipient" boolean, "isrepatassetsuggestedownerrecipient" boolean, "isinvoicerecipient" boolean, "isstatementapprovalrecipient" boolean);
 CREATE FUNCTION dbo."usp_getcontact_list"("clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
@@ -3308,20 +3092,6 @@ RETURNS SETOF dbo."usp_getcontact_simplelist_row" LANGUAGE sql STABLE AS $$
     WHERE (NOT coalesce($1, false) OR t."isactive")
       AND (NOT coalesce($2, false) OR t."isstatementapprovalrecipient")
       AND ($3 IS NULL OR t."clientid" = $3)
-    ORDER BY t."contactid"
-$$;
-
--- Silos/Contact_StatementApprovalContactList
-CREATE TYPE dbo."usp_getcontact_statementapprovalcontactlist_row" AS ("clientid" integer, "contactname" text, "emailaddress" text, "iscc" boolean, "isstatementapprovalexceeded" boolean);
-CREATE FUNCTION dbo."usp_getcontact_statementapprovalcontactlist"("clientid" integer DEFAULT NULL, "isstatementapprovalexceeded" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getcontact_statementapprovalcontactlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."contactname",
-           t."emailaddress",
-           t."iscc",
-           t."isstatementapprovalexceeded"
-    FROM dbo."contact" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
     ORDER BY t."contactid"
 $$;
 
@@ -4670,6 +4440,34 @@ $$;
 -- ForeignAsset
 -- ----------------------------------------------------------------------------------------------------
 
+-- Silos/ForeignAsset_ConsignmentRecipientList
+CREATE TYPE dbo."usp_getforeignasset_consignmentrecipientlist_row" AS ("consignmentclientid" integer, "displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "isexternal" boolean);
+CREATE FUNCTION dbo."usp_getforeignasset_consignmentrecipientlist"("consignmentclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getforeignasset_consignmentrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           t."displayname",
+           t."emailaddress",
+           t."isbcc",
+           t."iscc",
+           t."isexternal"
+    FROM dbo."foreignasset" t
+    ORDER BY t."foreignassetid"
+$$;
+
+-- Silos/ForeignAsset_OriginatorRecipientList
+CREATE TYPE dbo."usp_getforeignasset_originatorrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "originatorclientid" integer, "isexternal" boolean);
+CREATE FUNCTION dbo."usp_getforeignasset_originatorrecipientlist"("originatorclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getforeignasset_originatorrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."displayname",
+           t."emailaddress",
+           t."isbcc",
+           t."iscc",
+           t."originatorclientid",
+           t."isexternal"
+    FROM dbo."foreignasset" t
+    ORDER BY t."foreignassetid"
+$$;
+
 -- ----------------------------------------------------------------------------------------------------
 -- Haulier
 -- ----------------------------------------------------------------------------------------------------
@@ -5732,20 +5530,6 @@ $$;
 -- RepatAsset
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/RepatAsset_SuggestedOwnerRecipientList
-CREATE TYPE dbo."usp_getrepatasset_suggestedownerrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "suggestedownerclientid" integer, "isexternal" boolean);
-CREATE FUNCTION dbo."usp_getrepatasset_suggestedownerrecipientlist"("suggestedownerclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatasset_suggestedownerrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."displayname",
-           t."emailaddress",
-           t."isbcc",
-           t."iscc",
-           t."suggestedownerclientid",
-           t."isexternal"
-    FROM dbo."repatasset" t
-    ORDER BY t."repatassetid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ReportFile
 -- ----------------------------------------------------------------------------------------------------
@@ -6129,22 +5913,6 @@ RETURNS SETOF dbo."usp_getsalesorder_originatorrecipientlist_row" LANGUAGE sql S
     ORDER BY t."salesorderid"
 $$;
 
--- Silos/SalesOrder_Overnight
-CREATE FUNCTION dbo."usp_processsalesorder_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Overnight', NULL, NULL);
-END $$;
-
--- Silos/SalesOrder_Refresh
-CREATE FUNCTION dbo."usp_processsalesorder_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrder_Refresh', NULL, NULL);
-END $$;
-
 -- Silos/SalesOrder_Report
 CREATE TYPE dbo."usp_getsalesorder_report_row" AS ("actualdeliverydatetime" timestamp, "consignmentclientname" text, "isnonconforming" boolean, "originatorclientname" text, "salesorderid" integer, "salesorderno" integer, "hasforeignasset" boolean, "salesorderlineforeignassetcount" integer, "hasmissingasset" boolean, "reportdate" date, "hasmultipledisposalassettype" boolean, "hasmultiplerepatriationassettype" boolean, "hasmultipletriagerefurbishmentassettype" boolean, "hasprocessedasset" boolean, "isconsignmentclientinstaller" boolean);
 CREATE FUNCTION dbo."usp_getsalesorder_report"("salesorderid" integer DEFAULT NULL)
@@ -6393,14 +6161,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetmatchtypeid_row" LANGUAGE sql STAB
       AND ($6 IS NULL OR upper(t."duplicatetext") = upper($6))
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_AssetReportStatusID
-CREATE FUNCTION dbo."usp_processsalesorderline_assetreportstatusid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_AssetReportStatusID', NULL, NULL);
-END $$;
 
 -- Silos/SalesOrderLine_AssetSerialNo
 CREATE FUNCTION dbo."usp_processsalesorderline_assetserialno"("assetid" integer DEFAULT NULL, "newassetserialno" text DEFAULT NULL, INOUT "salesorderlineid" integer DEFAULT NULL, "isignoreisinstock" boolean DEFAULT NULL)
@@ -6832,6 +6592,74 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetactiontext_row" LANGUAGE sq
     ORDER BY t."salesorderlineid"
 $$;
 
+-- Silos/SalesOrderLine_ForeignAssetConfirmedList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "labelclientname" text, "locationid" integer, "manufacturername" text, "originatorclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "manufactureyear" integer, "salesorderno" integer, "foreignassetstatusid" integer, "foreignassetstatusname" text, "destructionapproveddatetime" timestamp, "dispatchapproveddatetime" timestamp, "foreignassetoriginatorclientemailsentdatetime" timestamp, "moduleserialno" text, "manufacturerserialno" text, "originatorclientname" text, "locationname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetconfirmedlist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           t."assetmodelname",
+           t."assetserialno",
+           t."assettypeid",
+           t."assettypename",
+           t."badgeclientname",
+           t."compositedeliverydate",
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."labelclientname",
+           t."locationid",
+           t."manufacturername",
+           t."originatorclientid",
+           t."salesorderid",
+           t."salesorderlineid",
+           t."trafficlightid",
+           t."manufactureyear",
+           t."salesorderno",
+           t."foreignassetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
+           t."destructionapproveddatetime",
+           t."dispatchapproveddatetime",
+           t."foreignassetoriginatorclientemailsentdatetime",
+           t."moduleserialno",
+           t."manufacturerserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid")
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."consignmentclientid" = $3)
+      AND ($4 IS NULL OR t."locationid" = $4)
+      AND ($6 IS NULL OR t."salesorderid" = $6)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetConfirmedSummaryList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" AS ("foreignassetconfirmedcount" integer, "originatorclientid" integer, "originatorclientname" text, "originatoremailnotsentcount" integer, "originatoremailsentcount" integer, "hasoriginatoremailnotsent" boolean, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "hasoriginatoremailsent" boolean, "originatordaysexpiredcount" integer, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist"("originatorclientid" integer DEFAULT NULL, "hasoriginatoremailnotsent" boolean DEFAULT NULL, "hasactiveforeignassetrecipient" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."foreignassetconfirmedcount",
+           t."originatorclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."originatoremailnotsentcount",
+           t."originatoremailsentcount",
+           t."hasoriginatoremailnotsent",
+           t."approvedfordestructioncount",
+           t."approvedfordispatchcount",
+           t."hasoriginatoremailsent",
+           t."originatordaysexpiredcount",
+           t."hasnoactiveforeignassetrecipient",
+           t."hasactiveforeignassetrecipient"
+    FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetConsignmentClientEmailSent
+CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetconsignmentclientemailsent"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetConsignmentClientEmailSent', "usp_processsalesorderline_foreignassetconsignmentclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
 -- Silos/SalesOrderLine_ForeignAssetDecisionInProgressList
 CREATE TYPE dbo."usp_getsalesorderline_foreignassetdecisioninprogresslist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "foreignassetactiontext" text, "foreignassetactiontextid" integer, "isselected" boolean, "labelclientname" text, "manufacturername" text, "salesorderlineid" integer, "servicecontractid" integer, "shortforeignassetactiontext" text, "suggestedservicecontractid" integer, "compositebadgelabelclientid" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetdecisioninprogresslist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "foreignassetactiontextid" integer DEFAULT NULL, "compositebadgelabelclientid" integer DEFAULT NULL)
@@ -6921,6 +6749,66 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist_row
            t."hasdropdown",
            t."originatordaysexpiredcount"
     FROM dbo."salesorderline" t
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetOriginatorClientEmailSent
+CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetoriginatorclientemailsent"("salesorderlineid" integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetOriginatorClientEmailSent', "usp_processsalesorderline_foreignassetoriginatorclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
+END $$;
+
+-- Silos/SalesOrderLine_ForeignAssetPendingList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendinglist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "foreignassetconsignmentclientemailsentdatetime" timestamp, "foreignassetstatusname" text, "labelclientname" text, "locationname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "salesorderlineid" integer, "salesorderno" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendinglist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendinglist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetmodelname",
+           t."assetserialno",
+           t."assettypename",
+           t."badgeclientname",
+           t."compositedeliverydate",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."foreignassetconsignmentclientemailsentdatetime",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
+           t."labelclientname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."manufacturername",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."salesorderlineid",
+           t."salesorderno"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+      AND ($2 IS NULL OR t."assettypeid" = $2)
+      AND ($3 IS NULL OR t."consignmentclientid" = $3)
+      AND ($4 IS NULL OR t."locationid" = $4)
+      AND ($5 IS NULL OR t."salesorderid" = $5)
+    ORDER BY t."salesorderlineid"
+$$;
+
+-- Silos/SalesOrderLine_ForeignAssetPendingSummaryList
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "foreignassetpendingcount" integer, "consignmentdecisioninprogresscount" integer, "consignmentemailnotsentcount" integer, "consignmentemailsentcount" integer, "consignmentimportinprogresscount" integer, "hasconsignmentdecisioninprogress" boolean, "hasconsignmentemailnotsent" boolean, "hasconsignmentimportinprogress" boolean, "isimportable" boolean, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
+CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendingsummarylist"("consignmentclientid" integer DEFAULT NULL, "hasconsignmentemailnotsent" boolean DEFAULT NULL, "hasactiveforeignassetrecipient" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."foreignassetpendingcount",
+           t."consignmentdecisioninprogresscount",
+           t."consignmentemailnotsentcount",
+           t."consignmentemailsentcount",
+           t."consignmentimportinprogresscount",
+           t."hasconsignmentdecisioninprogress",
+           t."hasconsignmentemailnotsent",
+           t."hasconsignmentimportinprogress",
+           t."isimportable",
+           t."hasnoactiveforeignassetrecipient",
+           t."hasactiveforeignassetrecipient"
+    FROM dbo."salesorderline" t
+    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -7352,14 +7240,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_originalservicecontractlist_row" LANGUA
       AND ($6 IS NULL OR t."salesorderid" = $6)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_Overnight
-CREATE FUNCTION dbo."usp_processsalesorderline_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_Overnight', NULL, NULL);
-END $$;
 
 -- Silos/SalesOrderLine_ProcessingCheckInPhotoList
 CREATE TYPE dbo."usp_getsalesorderline_processingcheckinphotolist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkinphotodate" date, "consignmentclientid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "assetmatchtypename" text);
@@ -7796,104 +7676,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatassetdispatchdestructionlist_row" 
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_RepatList
-CREATE TYPE dbo."usp_getsalesorderline_repatlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "compositeownerclientid" integer, "consignmentclientname" text, "labelclientname" text, "locationid" integer, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "repatassetstatusid" integer, "repatassetstatusname" text, "repatsuggestedowneremailsentdatetime" timestamp, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "destructionapproveddatetime" timestamp, "dispatchapproveddatetime" timestamp, "repatallowneremailsentdatetime" timestamp, "compositeownerclientname" text, "consignmentclientid" integer, "dispatchorderid" integer, "hasdispatchorderid" integer, "locationname" text, "modelgroupid" integer, "modelgroupname" text, "returnreasonid" integer, "returnreasonname" text, "handlingunitstocklocationname" text, "stocklocationname" text, "stocklocationstocklocationname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatlist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "repatassetstatusid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "destructionapprovedfromdate" date DEFAULT NULL, "destructionapprovedtodate" date DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assettypeid",
-           t."assettypename",
-           t."badgeclientname",
-           t."compositedeliverydate",
-           t."compositeownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."labelclientname",
-           t."locationid",
-           t."manufacturername",
-           t."manufacturerserialno",
-           t."manufactureyear",
-           t."moduleserialno",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."repatassetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."repatassetstatusid"),
-           t."repatsuggestedowneremailsentdatetime",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."salesorderno",
-           t."trafficlightid",
-           t."destructionapproveddatetime",
-           t."dispatchapproveddatetime",
-           t."repatallowneremailsentdatetime",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           t."consignmentclientid",
-           t."dispatchorderid",
-           t."hasdispatchorderid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."modelgroupid",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           t."returnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."handlingunitstocklocationname",
-           t."stocklocationname",
-           t."stocklocationstocklocationname"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."compositeownerclientid" = $3)
-      AND ($4 IS NULL OR t."locationid" = $4)
-      AND ($6 IS NULL OR t."salesorderid" = $6)
-      AND ($7 IS NULL OR t."consignmentclientid" = $7)
-      AND ($8 IS NULL OR t."modelgroupid" = $8)
-      AND ($9 IS NULL OR t."returnreasonid" = $9)
-      AND ($10 IS NULL OR t."destructionapproveddate" >= $10)
-      AND ($11 IS NULL OR t."destructionapproveddate"::date <= $11::date)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_RepatSuggestedOwnerEmailSent
-CREATE FUNCTION dbo."usp_processsalesorderline_repatsuggestedowneremailsent"("salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_RepatSuggestedOwnerEmailSent', "usp_processsalesorderline_repatsuggestedowneremailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderLine_RepatSummaryList
-CREATE TYPE dbo."usp_getsalesorderline_repatsummarylist_row" AS ("allownersemailnotsentcount" boolean, "allownersemailsentcount" boolean, "allownersnotificationexpiredcount" boolean, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "compositeownerclientid" integer, "compositeownerclientname" text, "hasownerdecisioninprogress" boolean, "hasownerimportinprogress" boolean, "hassuggestedowneremailnotsent" boolean, "ownerdecisioninprogresscount" integer, "ownerimportinprogresscount" integer, "repatassetactionid" integer, "repatassetpendingcount" integer, "suggestedowneremailnotsentcount" integer, "suggestedowneremailsentcount" integer, "suggestedownernotificationexpiredcount" integer, "isnotindustrylist" boolean, "hasdispatchanddestruction" boolean, "dispatchrequiredcount" integer, "isimportable" boolean, "hasnoactiverepatassetsuggestedownerrecipient" boolean, "hasactiverepatassetsuggestedownerrecipient" boolean, "hasundorepatassetactionimportinprogress" boolean, "hasnoundorepatassetactionimportinprogress" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatsummarylist"("compositeownerclientid" integer DEFAULT NULL, "hassuggestedowneremailnotsent" boolean DEFAULT NULL, "hasactiverepatassetsuggestedownerrecipient" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatsummarylist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."allownersemailnotsentcount",
-           t."allownersemailsentcount",
-           t."allownersnotificationexpiredcount",
-           t."approvedfordestructioncount",
-           t."approvedfordispatchcount",
-           t."compositeownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           t."hasownerdecisioninprogress",
-           t."hasownerimportinprogress",
-           t."hassuggestedowneremailnotsent",
-           t."ownerdecisioninprogresscount",
-           t."ownerimportinprogresscount",
-           t."repatassetactionid",
-           t."repatassetpendingcount",
-           t."suggestedowneremailnotsentcount",
-           t."suggestedowneremailsentcount",
-           t."suggestedownernotificationexpiredcount",
-           t."isnotindustrylist",
-           t."hasdispatchanddestruction",
-           t."dispatchrequiredcount",
-           t."isimportable",
-           t."hasnoactiverepatassetsuggestedownerrecipient",
-           t."hasactiverepatassetsuggestedownerrecipient",
-           t."hasundorepatassetactionimportinprogress",
-           t."hasnoundorepatassetactionimportinprogress"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."compositeownerclientid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_reportlist_row" AS ("consignmentclientid" integer, "salesorderid" integer, "assetreportstatusname" text, "salesorderno" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "checkedindate" date, "assettypename" text, "destroyeddate" date, "dispatcheddate" date, "dispatchordernotext" text, "isinstorage" boolean, "servicecontractname" text, "assetmodelid" integer, "assettypeid" integer, "assetmatchtypename" text, "isfunctionaltestcriticalfail" boolean, "isfunctionaltestfail" boolean, "isfunctionaltestpass" boolean, "isfunctionaltestpassafterrepair" boolean, "isloadtestcriticalfail" boolean, "isloadtestfail" boolean, "isloadtestpass" boolean, "isloadtestpassafterrepair" boolean, "ispackingcriticalfail" boolean, "ispackingfail" boolean, "ispackingpass" boolean, "ispackingpassafterrepair" boolean, "isvisualtestcriticalfail" boolean, "isvisualtestfail" boolean, "isvisualtestpass" boolean, "isvisualtestpassafterrepair" boolean, "noofcaps" integer, "servicecontractid" integer, "compositeprocessingcompletedate" date, "actualdeliverydate" date, "transferfromoriginatorclientname" text, "transferfromsalesorderno" text, "transfertosalesorderno" text, "dispatchtoclientname" text, "dispatchtoclientshortaddress" text, "lastprocesseddate" date, "manufacturername" text, "servicetypename" text, "assetreportoutcomename" text, "originatorclientname" text, "servicetypeid" integer, "hasprocessingcomplete" boolean, "criticalfailserviceitemnotes" text, "hasfunctionaltestcomplete" boolean, "hasloadtestcomplete" boolean, "haspackingcomplete" boolean, "hasvisualtestcomplete" boolean, "hascleaningcheckcomplete" boolean, "iscleaningcheckcriticalfail" boolean, "iscleaningcheckfail" boolean, "iscleaningcheckpass" boolean, "iscleaningcheckpassafterrepair" boolean, "hascheckinphoto" boolean, "criticalfailurecategoryname" text, "isallinstockandnotinstorage" boolean, "dispatchlayerstocklocationname" text, "dispatchpalletstocklocationname" text, "instockhandlingunitstocklocationname" text, "instocklocationname" text, "instockstockcagestocklocationname" text, "instockstocklayerstocklocationname" text, "instockstocklocationstocklocationname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_reportlist"("consignmentclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "actualdeliverydatefrom" date DEFAULT NULL, "actualdeliverydateto" date DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "servicetypeid" integer DEFAULT NULL)
@@ -8324,17 +8106,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_UpdateServiceContract', NULL, '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@NewServiceContractID=' || coalesce($2::text, 'NULL') || ', ' || '@NewServiceContractIsActive=' || coalesce($3::text, 'NULL') || ', ' || '@NewServiceContractName=' || coalesce($4::text, 'NULL') || ', ' || '@ServiceContractID=' || coalesce($5::text, 'NULL') || ', ' || '@IsCopyAllServiceItem=' || coalesce($6::text, 'NULL') || ', ' || '@IsIgnoreCopyAllServiceItemValidation=' || coalesce($7::text, 'NULL'));
 END $$;
-
--- Silos/SalesOrderLine_Validate
-CREATE TYPE dbo."usp_getsalesorderline_validate_row" AS ("assetserialno" text, "recordstatus" text, "isuservisible" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline_validate"("isuservisible" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_validate_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."recordstatus",
-           t."isuservisible"
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_WebAuditTrail
 CREATE TYPE dbo."usp_getsalesorderline_webaudittrail_row" AS ("assetid" integer, "auditdatetime" timestamp, "auditname" text, "clientid" integer, "destroyeddate" date, "destructioncertificatenotext" text, "filereffullname" text, "filerefid" integer, "hasdestructioncertificateid" integer, "hasfile" boolean, "notes" text, "salesorderlinefileid" integer, "salesorderlineid" integer, "salesorderno" integer);
@@ -9356,14 +9127,6 @@ RETURNS SETOF dbo."usp_getstocklocation_itemreportlist_row" LANGUAGE sql STABLE 
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_Overnight
-CREATE FUNCTION dbo."usp_processstocklocation_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_Overnight', NULL, NULL);
-END $$;
-
 -- Silos/StockLocation_StockCageCount
 CREATE TYPE dbo."usp_getstocklocation_stockcagecount_row" AS ("locationid" integer, "stockcagecount" integer, "stockcageservicecontractid" integer, "isstockcageforeignasset" boolean, "consignmentclientid" integer, "isinternal" boolean, "stockcageassetmodelid" integer, "stockcageassetstatusid" integer, "stockcagefailurecategoryid" integer, "stockcagemodelgroupid" integer, "assettypeid" integer, "isstockcagerepatriation" boolean, "stockcageownerclientid" integer, "stockcagereturnreasonid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_stockcagecount"("locationid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL)
@@ -9398,14 +9161,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagecount_row" LANGUAGE sql STABLE 
       AND ($13 IS NULL OR t."stockcagereturnreasonid" = $13)
     ORDER BY t."stocklocationid"
 $$;
-
--- Silos/StockLocation_StockCageMixedAsset
-CREATE FUNCTION dbo."usp_processstocklocation_stockcagemixedasset"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessStockLocation_StockCageMixedAsset', NULL, NULL);
-END $$;
 
 -- Silos/StockLocation_StockCageMixedAssetList
 CREATE TYPE dbo."usp_getstocklocation_stockcagemixedassetlist_row" AS ("assetcount" integer, "filterassetserialno" text, "filterconsignmentclientid" integer, "filterdispatchorderid" integer, "filtersalesorderid" integer, "filterservicecontractid" integer, "hasmixedasset" boolean, "hasmixedassetmodel" boolean, "hasmixedassetstatus" boolean, "hasmixedassettype" boolean, "hasmixedconsignmentclient" boolean, "hasmixedservicecontract" boolean, "isselected" boolean, "layercount" integer, "locationid" integer, "stockcagestocklocationid" integer, "stocklocationname" text, "isinternal" boolean, "isnotinternal" boolean, "handlingunitstocklocationname" text, "stocktakeid" integer, "hasmixedfailurecategory" boolean, "hasmixedforeignasset" boolean, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "hasmixedownerclient" boolean, "hasmixedrepatriation" boolean);
@@ -9484,16 +9239,6 @@ RETURNS SETOF dbo."usp_getstocklocation_suggestedstockcagebyassetid_row" LANGUAG
     WHERE ($1 IS NULL OR t."assetid" = $1)
       AND (NOT coalesce($2, false) OR t."hascheckinphoto")
       AND ($3 IS NULL OR t."assetmodelid" = $3)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_Validate
-CREATE TYPE dbo."usp_getstocklocation_validate_row" AS ("recordstatus" text, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_validate"()
-RETURNS SETOF dbo."usp_getstocklocation_validate_row" LANGUAGE sql STABLE AS $$
-    SELECT t."recordstatus",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid")
-    FROM dbo."stocklocation" t
     ORDER BY t."stocklocationid"
 $$;
 
