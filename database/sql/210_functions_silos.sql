@@ -4441,32 +4441,8 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ForeignAsset_ConsignmentRecipientList
-CREATE TYPE dbo."usp_getforeignasset_consignmentrecipientlist_row" AS ("consignmentclientid" integer, "displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "isexternal" boolean);
-CREATE FUNCTION dbo."usp_getforeignasset_consignmentrecipientlist"("consignmentclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getforeignasset_consignmentrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."consignmentclientid",
-           t."displayname",
-           t."emailaddress",
-           t."isbcc",
-           t."iscc",
-           t."isexternal"
-    FROM dbo."foreignasset" t
-    ORDER BY t."foreignassetid"
-$$;
 
 -- Silos/ForeignAsset_OriginatorRecipientList
-CREATE TYPE dbo."usp_getforeignasset_originatorrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "originatorclientid" integer, "isexternal" boolean);
-CREATE FUNCTION dbo."usp_getforeignasset_originatorrecipientlist"("originatorclientid" integer DEFAULT NULL, "isexternal" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getforeignasset_originatorrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."displayname",
-           t."emailaddress",
-           t."isbcc",
-           t."iscc",
-           t."originatorclientid",
-           t."isexternal"
-    FROM dbo."foreignasset" t
-    ORDER BY t."foreignassetid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- Haulier
@@ -6633,32 +6609,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE
 $$;
 
 -- Silos/SalesOrderLine_ForeignAssetConfirmedSummaryList
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" AS ("foreignassetconfirmedcount" integer, "originatorclientid" integer, "originatorclientname" text, "originatoremailnotsentcount" integer, "originatoremailsentcount" integer, "hasoriginatoremailnotsent" boolean, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "hasoriginatoremailsent" boolean, "originatordaysexpiredcount" integer, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist"("originatorclientid" integer DEFAULT NULL, "hasoriginatoremailnotsent" boolean DEFAULT NULL, "hasactiveforeignassetrecipient" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedsummarylist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."foreignassetconfirmedcount",
-           t."originatorclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."originatoremailnotsentcount",
-           t."originatoremailsentcount",
-           t."hasoriginatoremailnotsent",
-           t."approvedfordestructioncount",
-           t."approvedfordispatchcount",
-           t."hasoriginatoremailsent",
-           t."originatordaysexpiredcount",
-           t."hasnoactiveforeignassetrecipient",
-           t."hasactiveforeignassetrecipient"
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ForeignAssetConsignmentClientEmailSent
-CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetconsignmentclientemailsent"("salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetConsignmentClientEmailSent', "usp_processsalesorderline_foreignassetconsignmentclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderLine_ForeignAssetDecisionInProgressList
 CREATE TYPE dbo."usp_getsalesorderline_foreignassetdecisioninprogresslist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "foreignassetactiontext" text, "foreignassetactiontextid" integer, "isselected" boolean, "labelclientname" text, "manufacturername" text, "salesorderlineid" integer, "servicecontractid" integer, "shortforeignassetactiontext" text, "suggestedservicecontractid" integer, "compositebadgelabelclientid" integer);
@@ -6753,64 +6705,10 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist_row
 $$;
 
 -- Silos/SalesOrderLine_ForeignAssetOriginatorClientEmailSent
-CREATE FUNCTION dbo."usp_processsalesorderline_foreignassetoriginatorclientemailsent"("salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ForeignAssetOriginatorClientEmailSent', "usp_processsalesorderline_foreignassetoriginatorclientemailsent"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderLine_ForeignAssetPendingList
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendinglist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "foreignassetconsignmentclientemailsentdatetime" timestamp, "foreignassetstatusname" text, "labelclientname" text, "locationname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "originatorclientname" text, "salesorderlineid" integer, "salesorderno" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendinglist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendinglist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."badgeclientname",
-           t."compositedeliverydate",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."foreignassetconsignmentclientemailsentdatetime",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
-           t."labelclientname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."manufacturername",
-           t."manufacturerserialno",
-           t."manufactureyear",
-           t."moduleserialno",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."salesorderlineid",
-           t."salesorderno"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."consignmentclientid" = $3)
-      AND ($4 IS NULL OR t."locationid" = $4)
-      AND ($5 IS NULL OR t."salesorderid" = $5)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ForeignAssetPendingSummaryList
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "foreignassetpendingcount" integer, "consignmentdecisioninprogresscount" integer, "consignmentemailnotsentcount" integer, "consignmentemailsentcount" integer, "consignmentimportinprogresscount" integer, "hasconsignmentdecisioninprogress" boolean, "hasconsignmentemailnotsent" boolean, "hasconsignmentimportinprogress" boolean, "isimportable" boolean, "hasnoactiveforeignassetrecipient" boolean, "hasactiveforeignassetrecipient" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetpendingsummarylist"("consignmentclientid" integer DEFAULT NULL, "hasconsignmentemailnotsent" boolean DEFAULT NULL, "hasactiveforeignassetrecipient" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendingsummarylist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."foreignassetpendingcount",
-           t."consignmentdecisioninprogresscount",
-           t."consignmentemailnotsentcount",
-           t."consignmentemailsentcount",
-           t."consignmentimportinprogresscount",
-           t."hasconsignmentdecisioninprogress",
-           t."hasconsignmentemailnotsent",
-           t."hasconsignmentimportinprogress",
-           t."isimportable",
-           t."hasnoactiveforeignassetrecipient",
-           t."hasactiveforeignassetrecipient"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_InvalidServiceContractList
 CREATE TYPE dbo."usp_getsalesorderline_invalidservicecontractlist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "hasinvalidservicecontractsalesorder" boolean, "hasnoinvalidservicecontractsalesorder" boolean, "invalidservicecontractcount" integer, "invalidservicecontractpendingtransfercount" integer, "invalidservicecontractsalesorderid" integer, "invalidservicecontractsalesorderno" text);

@@ -88,14 +88,6 @@ RETURNS SETOF dbo.usp_system_geterrorlog_sqltimeoutalerttext_row LANGUAGE sql ST
     FROM span, n LEFT JOIN cfg ON true
 $$;
 
--- Silos/Config_AssetEventToDateTime (job AssetEventReportGenerator): the asset event report's period moves
--- on, from where the last one ended (else the start of yesterday) to now; CSVReportHelper.ExportAssetEvent
--- names its file by the period's end.
-CREATE FUNCTION dbo.usp_System_ProcessConfig_AssetEventToDateTime()
-RETURNS void LANGUAGE sql AS $$
-    UPDATE dbo.Config SET AssetEventFromDateTime = coalesce(AssetEventToDateTime, date_trunc('day', localtimestamp) - interval '1 day'),
-                          AssetEventToDateTime = localtimestamp
-$$;
 
 -- The period of the last asset event report, which ExportAssetEvent reads before any report ran.
 UPDATE dbo.Config SET AssetEventToDateTime = coalesce(AssetEventToDateTime, date_trunc('day', localtimestamp));
