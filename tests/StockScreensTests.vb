@@ -1,5 +1,5 @@
-' Uncaged assets, the warehouse stock location summary and the asset storage report (issue 17) through the
-' Silos their screens call, against the program's own database (DatabaseFixture).
+' Uncaged assets, the warehouse stock location summary, the asset storage report and pre-check-in packets
+' (issue 17) through the Silos their screens call, against the program's own database (DatabaseFixture).
 Imports GALROREN.Common.DAL
 Imports Xunit
 
@@ -53,6 +53,26 @@ Public Class StockScreensTests
     Assert.Equal(2, cageRow.Field(Of Integer)(Silos.AssetStorage_SummaryList.Fields.TOTALASSETCOUNT))
     Assert.Equal(2, cageRow.Field(Of Integer)(Silos.AssetStorage_SummaryList.Fields.TOTALSTORAGEDAYCOUNT))
     Assert.Equal(cage, cageRow.Field(Of Integer?)(Silos.AssetStorage_SummaryList.Fields.STOCKCAGESTOCKLOCATIONID))
+  End Sub
+
+  ''' <summary>A packet saved with two items (the editors' procedures) lists both items under the packet for its client only.</summary>
+  <Fact>
+  Public Sub PacketItemsAreListedForThePacketsClient()
+    Dim dal = OpenDal(_db)
+    Dim client = NewClient(_db, "Packet client")
+    Dim other = NewClient(_db, "Other client")
+    Dim packet = dal.AssetPreCheckIn.Save(Nothing, Nothing, "TRK-" & client, client)
+    Assert.True(packet.Success, packet.ErrorMessage)
+    Dim packetId = CInt(packet.ReturnValue)
+    For Each serial In {"PC1-", "PC2-"}
+      Dim item = dal.AssetPreCheckInItem.Save(packetId, Nothing, serial & client, Nothing)
+      Assert.True(item.Success, item.ErrorMessage)
+    Next
+
+    Dim items = dal.AssetPreCheckInItem_List.Get(client)
+    Assert.True(items.Success, items.ExtendedErrorMessage)
+    Assert.Equal({"PC1-" & client, "PC2-" & client}, items.Data.AsEnumerable().Where(Function(r) r.Field(Of Integer?)(Silos.AssetPreCheckInItem_List.Fields.ASSETPRECHECKINID) = packetId).Select(Function(r) r.Field(Of String)(Silos.AssetPreCheckInItem_List.Fields.ASSETSERIALNO)))
+    Assert.Equal(0, dal.AssetPreCheckInItem_List.Get(other).Data.Rows.Count)
   End Sub
 
 End Class
