@@ -9181,24 +9181,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdecisionreviewlist_row" LAN
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_ForeignAssetDispatchDestructionList
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist_row" AS ("approvedfordispatchcount" integer, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "originatorclientid" integer, "originatorclientname" text, "originatoremailsentcount" integer, "hasdropdown" boolean, "originatordaysexpiredcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist"("originatorclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."approvedfordispatchcount",
-           t."assettypeid",
-           t."assettypename",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."originatorclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."originatoremailsentcount",
-           t."hasdropdown",
-           t."originatordaysexpiredcount"
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_InvalidImport
 CREATE TYPE dbo."usp_getsalesorderline_invalidimport_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "importorderlineid" integer, "manufacturername" text, "manufactureyear" integer, "rowno" integer, "salesorderid" integer, "errormessage" text, "servicecontractname" text, "shorterrormessage" text, "clientpalletref" text, "suggestedownerclientname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_invalidimport"("salesorderid" integer DEFAULT NULL)

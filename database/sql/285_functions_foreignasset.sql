@@ -220,3 +220,21 @@ BEGIN
     DELETE FROM dbo.foreignassetactionimport i WHERE i."ConsignmentClientID" = $1;
     PERFORM dbo.ForeignAssetActionImport_Count($1);
 END $$;
+
+-- Foreign Assets (Dispatch and Destruction): the confirmed foreign assets counted per originator, consignment
+-- client and asset type.
+CREATE TYPE dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist_row" AS ("approvedfordispatchcount" integer, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "originatorclientid" integer, "originatorclientname" text, "originatoremailsentcount" integer, "hasdropdown" boolean, "originatordaysexpiredcount" integer);
+CREATE FUNCTION dbo.usp_GetSalesOrderLine_ForeignAssetDispatchDestructionList(OriginatorClientID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdispatchdestructionlist_row" LANGUAGE sql STABLE AS $$
+    SELECT g.dispatch, g.assettypeid, (SELECT t.assettypename FROM dbo.assettype t WHERE t.assettypeid = g.assettypeid),
+           g.consignmentclientid, (SELECT c.clientname FROM dbo.client c WHERE c.clientid = g.consignmentclientid),
+           g.originatorclientid, (SELECT c.clientname FROM dbo.client c WHERE c.clientid = g.originatorclientid), g.sent, true, g.expired
+    FROM (SELECT dbo.ForeignAsset_OwnerClientID(l) AS originatorclientid, l.consignmentclientid, l.assettypeid,
+                 count(*) FILTER (WHERE l.foreignassetstatusid = 9 OR coalesce(l.isdispatchapproved, false))::int AS dispatch,
+                 count(*) FILTER (WHERE l.foreignassetstatusid = 6)::int AS sent,
+                 count(*) FILTER (WHERE l.foreignassetstatusid = 7)::int AS expired
+          FROM dbo.salesorderline l
+          WHERE dbo.ForeignAsset_State(l) = 'C' AND ($1 IS NULL OR dbo.ForeignAsset_OwnerClientID(l) = $1)
+          GROUP BY 1, 2, 3) g
+    ORDER BY 7, 5, 3
+$$;
