@@ -123,6 +123,16 @@ Namespace Telerik.WinControls.UI
                                                              _isCommitting = False
                                                          End Try
                                                      End Sub
+            ' A combo cell shows its choice's display member (Mono's combo cell shows the raw value).
+            AddHandler GridControl.CellFormatting, Sub(s, e)
+                                                       Dim combo = TryCast(If(e.ColumnIndex >= 0, GridControl.Columns(e.ColumnIndex), Nothing), DataGridViewComboBoxColumn)
+                                                       Dim choices = TryCast(combo?.DataSource, DataTable)
+                                                       If choices Is Nothing OrElse e.Value Is Nothing OrElse IsDBNull(e.Value) OrElse Not choices.Columns.Contains(combo.ValueMember) OrElse Not choices.Columns.Contains(combo.DisplayMember) Then Exit Sub
+                                                       Dim choice = choices.Rows.Cast(Of DataRow)().FirstOrDefault(Function(r) String.Equals(Convert.ToString(r(combo.ValueMember)), Convert.ToString(e.Value)))
+                                                       If choice Is Nothing Then Exit Sub
+                                                       e.Value = Convert.ToString(choice(combo.DisplayMember))
+                                                       e.FormattingApplied = True
+                                                   End Sub
             AddHandler GridControl.CurrentCellDirtyStateChanged, Sub(s, e)
                                                                      ' Check boxes commit at once, so their change is seen without leaving the cell.
                                                                      If TypeOf GridControl.CurrentCell Is DataGridViewCheckBoxCell Then GridControl.CommitEdit(DataGridViewDataErrorContexts.Commit)

@@ -110,6 +110,11 @@ Namespace Controls.Grids
                     Dim column = TryCast(prop.GetValue(Nothing), GridColumn)
                     If column IsNot Nothing Then _columns.Add(column)
                 Next
+                ' Some screens hold their columns in Shared fields.
+                For Each field In _columnsType.GetFields(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static)
+                    Dim column = TryCast(field.GetValue(Nothing), GridColumn)
+                    If column IsNot Nothing AndAlso Not _columns.Contains(column) Then _columns.Add(column)
+                Next
             End If
             RebuildColumns()
             IsInitialised = True
