@@ -422,7 +422,12 @@ Namespace Telerik.WinControls.UI
             End If
             Select Case _maskType
                 Case MaskType.Numeric
-                    Text = CDec(_value).ToString(If(_mask = "", "G", _mask), CultureInfo.CurrentCulture)
+                    ' A "d" mask (whole number) is a format for integers only.
+                    If _mask.StartsWith("d", StringComparison.OrdinalIgnoreCase) Then
+                        Text = CLng(_value).ToString(_mask, CultureInfo.CurrentCulture)
+                    Else
+                        Text = CDec(_value).ToString(If(_mask = "", "G", _mask), CultureInfo.CurrentCulture)
+                    End If
                 Case MaskType.DateTime
                     Text = CDate(_value).ToString(If(_mask = "", "G", _mask), CultureInfo.CurrentCulture)
                 Case Else

@@ -3,8 +3,8 @@ Imports GALROREN.Common.DAL.Helpers
 
 Namespace Silos.RemoteServer
 ''' <summary>
-''' Both subs clear the same sixteen caches, including RemoteServer_UpdateScript, so after either
-''' one every listed cache starts empty.
+''' Both subs clear the same caches, the remote servers' own and RemoteServer_UpdateScript among
+''' them, so after either one every listed cache starts empty.
 ''' </summary>
 Public Class CacheExpiry
 
@@ -13,6 +13,7 @@ Public Class CacheExpiry
   ''' runs the stored procedure again.
   ''' </summary>
   Public Shared Sub ExpireSaveRelatedCache()
+    APSV.DataLayer.RemoteServer.CacheItemList.Clear()
     APSV.DataLayer.AssetServiceFile.CacheItemList.Clear()
     APSV.DataLayer.ClientInvoiceFile.CacheItemList.Clear()
     APSV.DataLayer.ClientInvoiceFile_WebList.CacheItemList.Clear()
@@ -32,6 +33,7 @@ Public Class CacheExpiry
   End Sub
 
   Public Shared Sub ExpireDeleteRelatedCache()
+    APSV.DataLayer.RemoteServer.CacheItemList.Clear()
     APSV.DataLayer.AssetServiceFile.CacheItemList.Clear()
     APSV.DataLayer.ClientInvoiceFile.CacheItemList.Clear()
     APSV.DataLayer.ClientInvoiceFile_WebList.CacheItemList.Clear()

@@ -93,7 +93,7 @@ Namespace Layout.Panels
                             Dim viewCell As ViewCell = viewRow.ViewCells(cellCounter)
                             ' Column styles are added in cell order, so cell index and column
                             ' index line up.
-                            rowPanel.ColumnStyles.Add(New ColumnStyle(viewCell.WidthSizeType, viewCell.Width))
+                            rowPanel.ColumnStyles.Add(New ColumnStyle(FixedSizeType(viewCell.WidthSizeType), viewCell.Width))
                             If Not viewCell.Control Is Nothing _
                                 Then
                                 ' The cell's padding replaces the control's own padding only when
@@ -173,13 +173,21 @@ Namespace Layout.Panels
 #Region "Private Methods"
 
         ''' <summary>
+        ''' An AutoSize item sizes to its panel, which does not size to its own content (AutoSize False),
+        ''' so the item's size is taken as the fixed size it gives.
+        ''' </summary>
+        Private Shared Function FixedSizeType(sizeType As SizeType) As SizeType
+            Return If(sizeType = SizeType.AutoSize, SizeType.Absolute, sizeType)
+        End Function
+
+        ''' <summary>
         ''' Each call adds one column style and one row style to the parent, sized from the view
         ''' item. The child is anchored on all sides so it fills its cell.
         ''' </summary>
         Private Function AddPanel(viewItem As BaseViewItem, parentViewPanel As LayoutPanel, Optional parentRowIndex As Integer? = 0, Optional parentColumnIndex As Integer? = 0, Optional panelRowCount As Integer? = 1, Optional panelColumnCount As Integer? = 1) As LayoutPanel
 
-            parentViewPanel.ColumnStyles.Add(New ColumnStyle(viewItem.WidthSizeType, viewItem.Width))
-            parentViewPanel.RowStyles.Add(New RowStyle(viewItem.HeightSizeType, viewItem.Height))
+            parentViewPanel.ColumnStyles.Add(New ColumnStyle(FixedSizeType(viewItem.WidthSizeType), viewItem.Width))
+            parentViewPanel.RowStyles.Add(New RowStyle(FixedSizeType(viewItem.HeightSizeType), viewItem.Height))
 
             Dim childPanel As New LayoutPanel() With {.RowCount = panelRowCount, .ColumnCount = panelColumnCount, .Anchor = (AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right)}
 
