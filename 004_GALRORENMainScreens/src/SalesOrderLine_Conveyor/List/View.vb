@@ -36,20 +36,20 @@ Public Class View
         Dim sections As New List(Of Layout.Views.ViewSection)
 
         'Header Panel
-        sections.Add(New Layout.Views.ViewSection() With {.HeightSizeType = SizeType.AutoSize, .Height = 118})
+        sections.Add(New Layout.Views.ViewSection() With {.HeightSizeType = SizeType.Absolute, .Height = 118})
         ' Sections, columns and rows are all reached by index further down, so the order of the
         ' Add calls decides what sections(0), ViewColumns(1) or ViewRows(2) refer to. Inserting an
         ' element earlier shifts every later index.
         sections(0).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.HEADER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(10, 10, 10, 10)})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 32})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 32})
         ' The title is the only percent cell in this row, so it takes the width left beside the
         ' user info label.
         sections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell() With {.Control = _cfg.Fields.HeaderPanelTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
-        sections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell() With {.Control = _cfg.Fields.HeaderPanelUserInfoLabel, .WidthSizeType = SizeType.AutoSize, .Width = 300})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 32})
+        sections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New Layout.Views.ViewCell() With {.Control = _cfg.Fields.HeaderPanelUserInfoLabel, .WidthSizeType = SizeType.Absolute, .Width = 300})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 32})
         sections(0).ViewColumns(0).ViewRows(1).ViewCells.Add(New Layout.Views.ViewCell() With {.Control = _cfg.Fields.HeaderPanelSubTitleLabel, .WidthSizeType = SizeType.Percent, .Width = 100})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 29})
-        sections(0).ViewColumns(0).ViewRows(2).ViewCells.Add(New Layout.Views.ViewCell() With {.Control = _cfg.Fields.SalesOrderLine_ClearConveyorButton, .WidthSizeType = SizeType.AutoSize, .Width = 160, .Padding = New Padding(0, 0, 10, 0)})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 29})
+        sections(0).ViewColumns(0).ViewRows(2).ViewCells.Add(New Layout.Views.ViewCell() With {.Control = _cfg.Fields.SalesOrderLine_ClearConveyorButton, .WidthSizeType = SizeType.Absolute, .Width = 160, .Padding = New Padding(0, 0, 10, 0)})
         ' This cell has no control and only fills the rest of the row.
         sections(0).ViewColumns(0).ViewRows(2).ViewCells.Add(New Layout.Views.ViewCell())
 
@@ -57,24 +57,24 @@ Public Class View
         sections.Add(New Layout.Views.ViewSection())
 
         'Filters Panel
-        sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.AutoSize, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
+        sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .WidthSizeType = SizeType.Absolute, .Width = 215, .Padding = New Padding(5, 0, 0, 10)})
         ' The expanded filter column starts at 215 wide, while the collapsed column below starts
         ' at 0. This first row holds the filter caption and a 30 wide collapse button.
-        sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.Padding = New Padding(0, 0, 2, 0), .HeightSizeType = SizeType.AutoSize, .Height = 41, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelExpandedFilterLabel}, New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelCollapseButton, .WidthSizeType = SizeType.AutoSize, .Width = 30}}})
+        sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.Padding = New Padding(0, 0, 2, 0), .HeightSizeType = SizeType.Absolute, .Height = 41, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelExpandedFilterLabel}, New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelCollapseButton, .WidthSizeType = SizeType.Absolute, .Width = 30}}})
         ' This is the only row in the column without a fixed height. It holds the whole stack of
         ' filter controls from GetFilterPanel.
         sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.Id = RalnoRo.WinForms.Constants.View.FILTER_PANEL, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = GetFilterPanel()}}})
         ' Row for the filter validation label, placed between the filters and the action buttons.
-        sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 22, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.Filter_ValidationLabel}}})
+        sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 22, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.Filter_ValidationLabel}}})
         ' The empty 10 wide cell is the gap between the Clear and Filter buttons.
-        sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.Padding = New Padding(5, 0, 10, 0), .HeightSizeType = SizeType.AutoSize, .Height = 39, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelClearButton}, New Layout.Views.ViewCell() With {.WidthSizeType = SizeType.AutoSize, .Width = 10}, New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelFilterButton}}})
+        sections(1).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.Padding = New Padding(5, 0, 10, 0), .HeightSizeType = SizeType.Absolute, .Height = 39, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelClearButton}, New Layout.Views.ViewCell() With {.WidthSizeType = SizeType.Absolute, .Width = 10}, New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelFilterButton}}})
 
         'Collapsed Filters Panel
-        sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.AutoSize, .Width = 0})
+        sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.COLLAPSED_FILTER_PANEL, .BackColor = MAINFORMSV.ApplicationColor, .ForeColor = MAINFORMSV.ForeColor, .Padding = New Padding(5, 0, 2, 10), .WidthSizeType = SizeType.Absolute, .Width = 0})
         ' Same 41 height as the expanded header row, so the expand and collapse buttons line up
         ' when the panels are switched.
-        sections(1).ViewColumns(1).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 41, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelExpandButton, .WidthSizeType = SizeType.AutoSize, .Width = 30}, New Layout.Views.ViewCell()}})
-        sections(1).ViewColumns(1).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 100, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelCollapsedFilterLabel, .WidthSizeType = SizeType.AutoSize, .Width = 36}}})
+        sections(1).ViewColumns(1).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 41, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelExpandButton, .WidthSizeType = SizeType.Absolute, .Width = 30}, New Layout.Views.ViewCell()}})
+        sections(1).ViewColumns(1).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 100, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.FilterPanelCollapsedFilterLabel, .WidthSizeType = SizeType.Absolute, .Width = 36}}})
 
         sections(1).AddViewColumn(New Layout.Views.ViewColumn() With {.Id = RalnoRo.WinForms.Constants.View.CONTENT_PANEL})
 
@@ -122,18 +122,18 @@ Public Class View
 
         ' Each filter is three rows: a 23 high label, a 29 high control and a 12 high spacer, 64
         ' pixels per filter.
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 23, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetTypeIDFilterComboBox_Label}}})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 29, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetTypeIDFilterComboBox}}})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 12})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 23, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetModelIDFilterComboBox_Label}}})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 29, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetModelIDFilterComboBox}}})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 12})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 23, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.ManufacturerIDFilterComboBox_Label}}})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 29, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.ManufacturerIDFilterComboBox}}})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 12})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 23, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetSerialNoFilterTextBox_Label}}})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 29, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetSerialNoFilterTextBox}}})
-        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.AutoSize, .Height = 12})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 23, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetTypeIDFilterComboBox_Label}}})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 29, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetTypeIDFilterComboBox}}})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 12})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 23, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetModelIDFilterComboBox_Label}}})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 29, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetModelIDFilterComboBox}}})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 12})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 23, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.ManufacturerIDFilterComboBox_Label}}})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 29, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.ManufacturerIDFilterComboBox}}})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 12})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 23, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetSerialNoFilterTextBox_Label}}})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 29, .ViewCells = New List(Of Layout.Views.ViewCell) From {New Layout.Views.ViewCell() With {.Control = _cfg.Fields.AssetSerialNoFilterTextBox}}})
+        sections(0).ViewColumns(0).AddViewRow(New Layout.Views.ViewRow() With {.HeightSizeType = SizeType.Absolute, .Height = 12})
 
         ' A final row with no cells and no size set, added after all the fixed-height rows.
         sections(0).ViewColumns(0).AddRow()
