@@ -832,40 +832,6 @@ RETURNS SETOF dbo."usp_getassetcheckin_byuniqueidentifier_row" LANGUAGE sql STAB
     ORDER BY t."assetcheckinid"
 $$;
 
--- Silos/AssetCheckIn_List
-CREATE TYPE dbo."usp_getassetcheckin_list_row" AS ("addeddatetime" timestamp, "assetcheckinid" integer, "assetmodelid" integer, "assetserialno" text, "assettypename" text, "badge" text, "badgeclientid" integer, "deliverypalletstocklocationname" text, "label" text, "labelclientid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "uniqueidentifier" text, "assettypeid" integer, "trafficlightid" integer, "isnotsuccess" boolean, "assetmodel" text, "manufacturer" text, "shorterrormessage" text, "shortwarningmessage" text, "salesorderid" integer, "laneno" text, "conveyorstatusname" text, "filterconveyorstatusid" integer, "hasattachedasset" boolean);
-CREATE FUNCTION dbo."usp_getassetcheckin_list"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "filterconveyorstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetcheckin_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addeddatetime",
-           t."assetcheckinid",
-           t."assetmodelid",
-           t."assetserialno",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."badge",
-           t."badgeclientid",
-           t."deliverypalletstocklocationname",
-           t."label",
-           t."labelclientid",
-           t."manufacturerserialno",
-           t."manufactureyear",
-           t."moduleserialno",
-           t."uniqueidentifier",
-           t."assettypeid",
-           t."trafficlightid",
-           t."isnotsuccess",
-           t."assetmodel",
-           t."manufacturer",
-           t."shorterrormessage",
-           t."shortwarningmessage",
-           t."salesorderid",
-           t."laneno",
-           t."conveyorstatusname",
-           t."filterconveyorstatusid",
-           t."hasattachedasset"
-    FROM dbo."assetcheckin" t
-    ORDER BY t."assetcheckinid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetCheckInFile
 -- ----------------------------------------------------------------------------------------------------
@@ -4364,26 +4330,6 @@ RETURNS SETOF dbo."usp_getconveyorasset_row" LANGUAGE sql STABLE AS $$
            t."laneno"
     FROM dbo."conveyorasset" t
     WHERE ($1 IS NULL OR t."conveyorassetid" = $1)
-    ORDER BY t."conveyorassetid"
-$$;
-
--- Silos/ConveyorAsset_List
-CREATE TYPE dbo."usp_getconveyorasset_list_row" AS ("addeddatetime" timestamp, "assetserialno" text, "conveyorassetid" integer, "conveyorstatusname" text, "filterconveyorstatusid" integer, "isnotsuccess" boolean, "laneno" text, "modename" text, "shorterrormessage" text, "shortwarningmessage" text, "trafficlightid" integer, "uniqueidentifier" text);
-CREATE FUNCTION dbo."usp_getconveyorasset_list"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "filterconveyorstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getconveyorasset_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addeddatetime",
-           t."assetserialno",
-           t."conveyorassetid",
-           t."conveyorstatusname",
-           t."filterconveyorstatusid",
-           t."isnotsuccess",
-           t."laneno",
-           t."modename",
-           t."shorterrormessage",
-           t."shortwarningmessage",
-           t."trafficlightid",
-           t."uniqueidentifier"
-    FROM dbo."conveyorasset" t
     ORDER BY t."conveyorassetid"
 $$;
 

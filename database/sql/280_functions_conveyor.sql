@@ -220,6 +220,67 @@ BEGIN
     RETURNING c.ConveyorAssetID INTO usp_ProcessConveyorLane_ByAssetSerialNo.ConveyorAssetID;
 END $$;
 
+-- The Check In and Re-Sort API calls of the dates given (the day of Date To included), whose serial number
+-- or unique identifier holds the search text, of the status and the other filters given.
+CREATE TYPE dbo."usp_getassetcheckin_list_row" AS ("addeddatetime" timestamp, "assetcheckinid" integer, "assetmodelid" integer, "assetserialno" text, "assettypename" text, "badge" text, "badgeclientid" integer, "deliverypalletstocklocationname" text, "label" text, "labelclientid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "uniqueidentifier" text, "assettypeid" integer, "trafficlightid" integer, "isnotsuccess" boolean, "assetmodel" text, "manufacturer" text, "shorterrormessage" text, "shortwarningmessage" text, "salesorderid" integer, "laneno" text, "conveyorstatusname" text, "filterconveyorstatusid" integer, "hasattachedasset" boolean);
+CREATE FUNCTION dbo."usp_getassetcheckin_list"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "filterconveyorstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetcheckin_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addeddatetime",
+           t."assetcheckinid",
+           t."assetmodelid",
+           t."assetserialno",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."badge",
+           t."badgeclientid",
+           t."deliverypalletstocklocationname",
+           t."label",
+           t."labelclientid",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           t."uniqueidentifier",
+           t."assettypeid",
+           t."trafficlightid",
+           t."isnotsuccess",
+           t."assetmodel",
+           t."manufacturer",
+           t."shorterrormessage",
+           t."shortwarningmessage",
+           t."salesorderid",
+           t."laneno",
+           t."conveyorstatusname",
+           t."filterconveyorstatusid",
+           t."hasattachedasset"
+    FROM dbo."assetcheckin" t
+    WHERE ($1 IS NULL OR t."addeddatetime" >= $1) AND ($2 IS NULL OR t."addeddatetime" < $2 + 1)
+      AND ($3 IS NULL OR t."assetmodelid" = $3) AND ($4 IS NULL OR t."badgeclientid" = $4) AND ($5 IS NULL OR t."labelclientid" = $5)
+      AND ($6 IS NULL OR upper(t."assetserialno") LIKE '%' || upper($6) || '%' OR upper(t."uniqueidentifier") LIKE '%' || upper($6) || '%')
+      AND ($7 IS NULL OR t."assettypeid" = $7) AND ($8 IS NULL OR t."salesorderid" = $8) AND ($9 IS NULL OR t."filterconveyorstatusid" = $9)
+    ORDER BY t."assetcheckinid"
+$$;
+
+CREATE TYPE dbo."usp_getconveyorasset_list_row" AS ("addeddatetime" timestamp, "assetserialno" text, "conveyorassetid" integer, "conveyorstatusname" text, "filterconveyorstatusid" integer, "isnotsuccess" boolean, "laneno" text, "modename" text, "shorterrormessage" text, "shortwarningmessage" text, "trafficlightid" integer, "uniqueidentifier" text);
+CREATE FUNCTION dbo."usp_getconveyorasset_list"("datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "filterconveyorstatusid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getconveyorasset_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addeddatetime",
+           t."assetserialno",
+           t."conveyorassetid",
+           t."conveyorstatusname",
+           t."filterconveyorstatusid",
+           t."isnotsuccess",
+           t."laneno",
+           t."modename",
+           t."shorterrormessage",
+           t."shortwarningmessage",
+           t."trafficlightid",
+           t."uniqueidentifier"
+    FROM dbo."conveyorasset" t
+    WHERE ($1 IS NULL OR t."addeddatetime" >= $1) AND ($2 IS NULL OR t."addeddatetime" < $2 + 1)
+      AND ($3 IS NULL OR upper(t."assetserialno") LIKE '%' || upper($3) || '%' OR upper(t."uniqueidentifier") LIKE '%' || upper($3) || '%')
+      AND ($4 IS NULL OR t."filterconveyorstatusid" = $4)
+    ORDER BY t."conveyorassetid"
+$$;
+
 -- The lines on the conveyor (checked in from it and not yet emptied off it).
 CREATE TYPE dbo."usp_getsalesorderline_conveyorlist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "servicecontractname" text, "trafficlightid" integer, "salesorderlineid" integer, "deliverypalletstocklocationname" text, "checkedindatetime" timestamp, "assetid" integer, "conveyorstocklocationname" text, "modelgroupname" text, "compositeownerclientname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_conveyorlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)
