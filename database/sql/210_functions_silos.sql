@@ -12537,18 +12537,6 @@ BEGIN
     DELETE FROM dbo."stocktakestocklocation" t WHERE t."stocktakestocklocationid" = $1;
 END $$;
 
--- Silos/StocktakeStockLocation_DispatchPallet
-CREATE FUNCTION dbo."usp_savestocktakestocklocation_dispatchpallet"("stocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, INOUT "stocktakestocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."stocktakestocklocation" AS t ("stocklocationname", "stocktakeid") VALUES ($1, $2) RETURNING t."stocktakestocklocationid" INTO "usp_savestocktakestocklocation_dispatchpallet"."stocktakestocklocationid";
-    ELSE
-        UPDATE dbo."stocktakestocklocation" AS t SET "stocklocationname" = $1, "stocktakeid" = $2 WHERE t."stocktakestocklocationid" = $3;
-    END IF;
-END $$;
-
 -- Silos/StocktakeStockLocation_DispatchPalletList
 CREATE TYPE dbo."usp_getstocktakestocklocation_dispatchpalletlist_row" AS ("stocktakeid" integer, "stocktakestocklocationid" integer, "completeddatetime" timestamp, "completedbyuserinitials" text, "expectedcount" integer, "originalcount" integer, "unexpectedcount" integer, "stocklocationname" text, "missingcount" integer, "isnotcomplete" boolean, "pendingcount" integer, "stocklocationid" integer, "stocktakestatusname" text, "trafficlightid" integer, "locationname" text);
 CREATE FUNCTION dbo."usp_getstocktakestocklocation_dispatchpalletlist"("stocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL)

@@ -26,32 +26,41 @@ BEGIN
     END IF;
 END $$;
 
--- Puts a stock cage on a stocktake; the assets standing in it are expected there (Pending).
-CREATE FUNCTION dbo.usp_SaveStocktakeStockLocation_StockCage(stocktakeid integer DEFAULT NULL, INOUT stocktakestocklocationid integer DEFAULT NULL,
-        stocklocationname text DEFAULT NULL)
+-- Puts a stock cage (or dispatch pallet) on a stocktake; the assets standing in it are expected there (Pending).
+CREATE FUNCTION dbo.stocktake_addstockitem(stocktakeid integer, stocklocationname text, typeid integer) RETURNS integer
 LANGUAGE plpgsql AS $$
-DECLARE v_cage integer := dbo.stocklocation_stockcageid($3);
+DECLARE v_item dbo.stocklocation; v_id integer;
 BEGIN
     PERFORM dbo.stocktake_open($1);
-    IF v_cage IS NULL THEN
-        RAISE EXCEPTION '*Stock Cage ''%'' does not exist', $3;
+    SELECT * INTO v_item FROM dbo.stocklocation c WHERE c.stocklocationtypeid = $3 AND upper(c.stocklocationname) = upper(btrim($2));
+    IF v_item.stocklocationid IS NULL THEN
+        RAISE EXCEPTION '*% ''%'' does not exist', CASE $3 WHEN 3 THEN 'Stock Cage' ELSE 'Dispatch Pallet' END, $2;
     END IF;
-    IF EXISTS (SELECT 1 FROM dbo.stocktakestocklocation s WHERE s.stocktakeid = $1 AND s.stocklocationid = v_cage) THEN
-        RAISE EXCEPTION '*Stock Cage ''%'' is already on this Stocktake', $3;
+    IF EXISTS (SELECT 1 FROM dbo.stocktakestocklocation s WHERE s.stocktakeid = $1 AND s.stocklocationid = v_item.stocklocationid) THEN
+        RAISE EXCEPTION '*''%'' is already on this Stocktake', v_item.stocklocationname;
     END IF;
     INSERT INTO dbo.stocktakestocklocation AS s (stocktakeid, stocklocationid, stockcagestocklocationid, stocklocationname, locationid,
             layercount, isinternal, stocktaketypeid, isnotcomplete, isnotcompleteorcancelled, parentstocklocationfullname)
-    SELECT $1, c.stocklocationid, c.stocklocationid, c.stocklocationname, c.locationid, c.layercount, c.isinternal,
-           (SELECT t.stocktaketypeid FROM dbo.stocktake t WHERE t.stocktakeid = $1), true, true, c.parentstocklocationname
-    FROM dbo.stocklocation c WHERE c.stocklocationid = v_cage
-    RETURNING s.stocktakestocklocationid INTO usp_SaveStocktakeStockLocation_StockCage.stocktakestocklocationid;
+    VALUES ($1, v_item.stocklocationid, CASE WHEN $3 = 3 THEN v_item.stocklocationid END, v_item.stocklocationname, v_item.locationid,
+            v_item.layercount, v_item.isinternal, (SELECT t.stocktaketypeid FROM dbo.stocktake t WHERE t.stocktakeid = $1), true, true,
+            v_item.parentstocklocationname)
+    RETURNING s.stocktakestocklocationid INTO v_id;
     INSERT INTO dbo.stocktakeasset (stocktakeid, stocktakestocklocationid, assetid, assetserialno, assetmodelid, assettypeid,
             expectedstocklocationid, expectedstocklayerstocklocationfullname, stocktakeitemstatusid, consignmentclientid)
-    SELECT $1, usp_SaveStocktakeStockLocation_StockCage.stocktakestocklocationid, a.assetid, a.assetserialno, a.assetmodelid,
-           a.assettypeid, a.stocklayerstocklocationid, a.instockstocklocationname, 6, a.consignmentclientid
-    FROM dbo.asset a WHERE a.stockcagestocklocationid = v_cage AND a.isinstock;
+    SELECT $1, v_id, a.assetid, a.assetserialno, a.assetmodelid, a.assettypeid, coalesce(a.stocklayerstocklocationid, a.dispatchpalletstocklocationid),
+           coalesce(a.instockstocklocationname, v_item.stocklocationname), 6, a.consignmentclientid
+    FROM dbo.asset a
+    WHERE CASE WHEN $3 = 3 THEN a.stockcagestocklocationid ELSE a.dispatchpalletstocklocationid END = v_item.stocklocationid AND a.isinstock;
     PERFORM dbo.usp_ProcessStocktake_CalcTotals($1);
+    RETURN v_id;
 END $$;
+
+CREATE FUNCTION dbo.usp_SaveStocktakeStockLocation_StockCage(stocktakeid integer DEFAULT NULL, INOUT stocktakestocklocationid integer DEFAULT NULL,
+        stocklocationname text DEFAULT NULL)
+LANGUAGE sql AS $$ SELECT dbo.stocktake_addstockitem($1, $3, 3) $$;
+CREATE FUNCTION dbo.usp_SaveStocktakeStockLocation_DispatchPallet(stocklocationname text DEFAULT NULL, stocktakeid integer DEFAULT NULL,
+        INOUT stocktakestocklocationid integer DEFAULT NULL)
+LANGUAGE sql AS $$ SELECT dbo.stocktake_addstockitem($2, $1, 8) $$;
 
 -- Puts a warehouse place on a stocktake; the stock items standing in it are expected there (Pending).
 CREATE FUNCTION dbo.usp_SaveStocktakeStockLocation_StockLocation(stocklocationid integer DEFAULT NULL, stocktakeid integer DEFAULT NULL,
