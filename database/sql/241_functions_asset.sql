@@ -291,3 +291,32 @@ RETURNS SETOF dbo.usp_getsalesorderline_processingsearch_row LANGUAGE sql STABLE
       AND ($2 IS NULL OR t.salesorderlineid = $2)
     ORDER BY t.salesorderlineid DESC
 $$;
+
+-- A processing step's files (AssetServiceItem_File.Editor): the uploaded file (FileRef) is attached to or
+-- taken off the step.
+CREATE TYPE dbo.usp_getassetservicefile_row AS (assetservicefileid integer, assetserviceitemid integer, lastupdatedtext text,
+    filerefid integer, clientid integer, filesizemb numeric, filereffullname text);
+CREATE FUNCTION dbo.usp_GetAssetServiceFile(assetserviceitemid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getassetservicefile_row LANGUAGE sql STABLE AS $$
+    SELECT t.assetservicefileid, t.assetserviceitemid, t.lastupdatedtext, t.filerefid, f.clientid, f.filesizemb,
+           f.filename || coalesce(f.fileextension, '')
+    FROM dbo.assetservicefile t LEFT JOIN dbo.fileref f ON f.filerefid = t.filerefid
+    WHERE ($1 IS NULL OR t.assetserviceitemid = $1)
+    ORDER BY t.assetservicefileid
+$$;
+
+CREATE FUNCTION dbo.usp_SaveAssetServiceFile(INOUT assetservicefileid integer DEFAULT NULL, assetserviceitemid integer DEFAULT NULL,
+        filerefid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF coalesce($1, 0) = 0 THEN
+        INSERT INTO dbo.assetservicefile AS t (assetserviceitemid) VALUES ($2) RETURNING t.assetservicefileid INTO usp_SaveAssetServiceFile.assetservicefileid;
+    END IF;
+    UPDATE dbo.assetservicefile t SET assetserviceitemid = $2, filerefid = $3, lastupdatedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
+    WHERE t.assetservicefileid = usp_SaveAssetServiceFile.assetservicefileid;
+END $$;
+
+CREATE FUNCTION dbo.usp_DeleteAssetServiceFile(assetservicefileid integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    DELETE FROM dbo.assetservicefile t WHERE t.assetservicefileid = $1;
+$$;
