@@ -892,22 +892,6 @@ $$;
 -- AssetServiceFile
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/AssetServiceFile
-CREATE FUNCTION dbo."usp_saveassetservicefile"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."assetservicefile" DEFAULT VALUES;
-END $$;
-
--- Silos/AssetServiceFile
-CREATE FUNCTION dbo."usp_deleteassetservicefile"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    NULL;  -- nothing the tables hold matches its parameters
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetServiceItem
 -- ----------------------------------------------------------------------------------------------------
@@ -9526,18 +9510,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     DELETE FROM dbo."stocktakestocklocation" t WHERE t."stocktakestocklocationid" = $1;
-END $$;
-
--- Silos/StocktakeStockLocation_DispatchPallet
-CREATE FUNCTION dbo."usp_savestocktakestocklocation_dispatchpallet"("stocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, INOUT "stocktakestocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."stocktakestocklocation" AS t ("stocklocationname", "stocktakeid") VALUES ($1, $2) RETURNING t."stocktakestocklocationid" INTO "usp_savestocktakestocklocation_dispatchpallet"."stocktakestocklocationid";
-    ELSE
-        UPDATE dbo."stocktakestocklocation" AS t SET "stocklocationname" = $1, "stocktakeid" = $2 WHERE t."stocktakestocklocationid" = $3;
-    END IF;
 END $$;
 
 -- Silos/StocktakeStockLocation_DispatchPalletList
