@@ -5,8 +5,117 @@
 
 -- A new order is Open and takes the next order number.
 CREATE SEQUENCE IF NOT EXISTS dbo.salesorderno_seq;
+SELECT setval('dbo.salesorderno_seq', coalesce((SELECT max(o.salesorderno) FROM dbo.salesorder o), 0) + 1, false);
 ALTER TABLE dbo.salesorder ALTER COLUMN salesorderstatusid SET DEFAULT 1,
     ALTER COLUMN salesorderno SET DEFAULT nextval('dbo.salesorderno_seq');
+
+-- The order's cancelled text is a text (when it was cancelled), as SalesOrder.Details reads it; usp_GetSalesOrder
+-- is the generated one with that column so typed.
+DO $$ BEGIN
+    IF (SELECT data_type FROM information_schema.columns WHERE table_schema = 'dbo' AND table_name = 'salesorder'
+        AND column_name = 'cancelledtext') = 'boolean' THEN
+        ALTER TABLE dbo.salesorder ALTER COLUMN cancelledtext DROP DEFAULT, ALTER COLUMN cancelledtext DROP NOT NULL,
+            ALTER COLUMN cancelledtext TYPE text USING NULL;
+    END IF;
+END $$;
+
+CREATE TYPE dbo."usp_getsalesorder_row" AS ("consignmentclientid" integer, "isnonconforming" boolean, "originatorclientid" integer, "salesorderid" integer, "salesorderlinecount" integer, "salesorderno" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "unloadedweight" numeric, "weighbridgeticketno" integer, "salesorderfullname" text, "orderdatetime" timestamp, "consignmentclientname" text, "originatorclientname" text, "actualdeliverydatetime" timestamp, "trafficlightid" integer, "ischeckedin" boolean, "isnotcheckedin" boolean, "salesorderlinenotcheckedincount" integer, "salesorderstatusid" integer, "actualdeliverytext" text, "addedtext" text, "cancelledtext" text, "checkedintext" text, "confirmedtext" text, "lastupdatedtext" text, "weighbridgeticketname" text, "salesorderlineforeignassetcount" integer, "locationid" integer, "locationname" text, "istransfer" boolean, "salesorderlineimport_invalidcount" integer, "salesorderlineimport_validcount" integer, "hasinvalidimport" boolean, "hasvalidimport" boolean, "collectionaddressid" integer, "hassalesorderline" boolean, "hasnosalesorderlineimport" boolean, "hassalesorderlineimport" boolean, "hasnodisposal" boolean, "hasnorepatriation" boolean, "hasnotriagerefurbishment" boolean, "disposalreportsenttext" text, "repatriationreportsenttext" text, "triageconsignmentreportsenttext" text, "triageoriginatorreportsenttext" text, "hasmissingrepatriationnotification" boolean, "expectedpalletcount" integer, "hasnoforeignassetsalesorderline" boolean, "hasnomissingsalesorderline" boolean, "ischargeable" boolean, "nonconformancenotes" text, "ordernotes" text, "hasalldeliverypalletcheckedin" boolean, "salesordertransferlinecount" integer, "salesordertransferlineimport_invalidcount" integer, "salesordertransferlineimport_validcount" integer, "hasinvalidtransferimport" boolean, "hasnosalesordertransferlineimport" boolean, "hassalesordertransferlineimport" boolean, "hasvalidtransferimport" boolean, "hassalesordertransferline" boolean, "isopentransfer" boolean, "salesordertypeid" integer, "salesordertypename" text, "salesorderstatusname" text, "isincoming" boolean, "isconsignmentclientowner" boolean, "isrepatriationtransfer" boolean, "isservicecontracttransfer" boolean, "repatriatedfromclientid" integer, "repatriatedfromclientname" text, "salesorderfilecount" integer, "isquarantinetransferadd" boolean, "isquarantinetransferremove" boolean, "salesorderassettypecount" integer, "isinvalidservicecontracttransfer" boolean, "hasconsignmentsummaryrecipient" boolean, "hasoriginatorsummaryrecipient" boolean, "salesorderloadid" integer, "deliverypalletcount" integer, "transportcost" numeric, "clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "isinvoicegroup" boolean, "isconfirmed" boolean, "isnotconfirmed" boolean, "isthn" boolean, "isthnandisincoming" boolean, "isnotincoming" boolean);
+CREATE FUNCTION dbo."usp_getsalesorder"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_row" LANGUAGE sql STABLE AS $$
+    SELECT t."consignmentclientid",
+           t."isnonconforming",
+           t."originatorclientid",
+           t."salesorderid",
+           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."salesorderid" = t."salesorderid"),
+           t."salesorderno",
+           t."scheduledcollectiondate",
+           t."scheduleddeliverydate",
+           t."unloadedweight",
+           t."weighbridgeticketno",
+           t."salesorderfullname",
+           t."orderdatetime",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
+           t."actualdeliverydatetime",
+           t."trafficlightid",
+           t."ischeckedin",
+           t."isnotcheckedin",
+           t."salesorderlinenotcheckedincount",
+           t."salesorderstatusid",
+           t."actualdeliverytext",
+           t."addedtext",
+           t."cancelledtext",
+           t."checkedintext",
+           t."confirmedtext",
+           t."lastupdatedtext",
+           t."weighbridgeticketname",
+           t."salesorderlineforeignassetcount",
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."istransfer",
+           t."salesorderlineimport_invalidcount",
+           t."salesorderlineimport_validcount",
+           t."hasinvalidimport",
+           t."hasvalidimport",
+           t."collectionaddressid",
+           t."hassalesorderline",
+           t."hasnosalesorderlineimport",
+           t."hassalesorderlineimport",
+           t."hasnodisposal",
+           t."hasnorepatriation",
+           t."hasnotriagerefurbishment",
+           t."disposalreportsenttext",
+           t."repatriationreportsenttext",
+           t."triageconsignmentreportsenttext",
+           t."triageoriginatorreportsenttext",
+           t."hasmissingrepatriationnotification",
+           t."expectedpalletcount",
+           t."hasnoforeignassetsalesorderline",
+           t."hasnomissingsalesorderline",
+           t."ischargeable",
+           t."nonconformancenotes",
+           t."ordernotes",
+           t."hasalldeliverypalletcheckedin",
+           (SELECT count(*)::int FROM dbo."salesordertransferline" x WHERE x."salesorderid" = t."salesorderid"),
+           t."salesordertransferlineimport_invalidcount",
+           t."salesordertransferlineimport_validcount",
+           t."hasinvalidtransferimport",
+           t."hasnosalesordertransferlineimport",
+           t."hassalesordertransferlineimport",
+           t."hasvalidtransferimport",
+           t."hassalesordertransferline",
+           t."isopentransfer",
+           t."salesordertypeid",
+           (SELECT x."salesordertypename" FROM dbo."salesordertype" x WHERE x."salesordertypeid" = t."salesordertypeid"),
+           (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
+           t."isincoming",
+           t."isconsignmentclientowner",
+           t."isrepatriationtransfer",
+           t."isservicecontracttransfer",
+           t."repatriatedfromclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."repatriatedfromclientid"),
+           (SELECT count(*)::int FROM dbo."salesorderfile" x WHERE x."salesorderid" = t."salesorderid"),
+           t."isquarantinetransferadd",
+           t."isquarantinetransferremove",
+           (SELECT count(*)::int FROM dbo."salesorderassettype" x WHERE x."salesorderid" = t."salesorderid"),
+           t."isinvalidservicecontracttransfer",
+           t."hasconsignmentsummaryrecipient",
+           t."hasoriginatorsummaryrecipient",
+           t."salesorderloadid",
+           t."deliverypalletcount",
+           t."transportcost",
+           t."clientinvoicegroupid",
+           t."clientinvoicegrouptypeid",
+           t."isinvoicegroup",
+           t."isconfirmed",
+           t."isnotconfirmed",
+           t."isthn",
+           t."isthnandisincoming",
+           t."isnotincoming"
+    FROM dbo."salesorder" t
+    WHERE ($1 IS NULL OR t."salesorderid" = $1)
+    ORDER BY t."salesorderid"
+$$;
 
 CREATE FUNCTION dbo.SalesOrder_SetStatus(SalesOrderID integer, SalesOrderStatusID integer)
 RETURNS void LANGUAGE sql AS $$
@@ -44,7 +153,7 @@ BEGIN
         RAISE EXCEPTION '*The consignment order has checked-in assets and cannot be cancelled';
     END IF;
     PERFORM dbo.SalesOrder_SetStatus($1, 7);
-    UPDATE dbo.salesorder o SET cancelledtext = true WHERE o.salesorderid = $1;
+    UPDATE dbo.salesorder o SET cancelledtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') WHERE o.salesorderid = $1;
 END $$;
 
 -- Delivery: the weighbridge ticket, unloaded weight and delivery pallet count, and the status Delivered; undo

@@ -98,7 +98,7 @@ Namespace Client.Details
             AccountManagerUIDComboBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "AccountManagerUIDComboBox_Label", .Caption = "Account Manager:"}
             AccountManagerUIDComboBox = New RalnoRo.WinForms.Controls.ComboBoxes.ComboBox With {.Name = "AccountManagerUIDComboBox"}
             CreditDaysTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "CreditDaysTextBox_Label", .Caption = "Credit Days:"}
-            CreditDaysTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "CreditDaysTextBox"}
+            CreditDaysTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "CreditDaysTextBox", .FormatString = "n0"}
             DefaultClientInvoiceGroupTypeIDComboBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "DefaultClientInvoiceGroupTypeIDComboBox_Label", .Caption = "Default Client Invoice Group Type:"}
             DefaultClientInvoiceGroupTypeIDComboBox = New RalnoRo.WinForms.Controls.ComboBoxes.ComboBox With {.Name = "DefaultClientInvoiceGroupTypeIDComboBox"}
             InvoiceFooterTextTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "InvoiceFooterTextTextBox_Label", .Caption = "Invoice Footer:"}
@@ -110,9 +110,9 @@ Namespace Client.Details
             IsPORefReqCheckBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "IsPORefReqCheckBox_Label", .Caption = "Is PO Ref Req:"}
             IsPORefReqCheckBox = New RalnoRo.WinForms.Controls.CheckBoxes.CheckBox With {.Name = "IsPORefReqCheckBox"}
             StatementApprovalFinalLimitDaysTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "StatementApprovalFinalLimitDaysTextBox_Label", .Caption = "Statement Approval Final Limit Days:"}
-            StatementApprovalFinalLimitDaysTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "StatementApprovalFinalLimitDaysTextBox"}
+            StatementApprovalFinalLimitDaysTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "StatementApprovalFinalLimitDaysTextBox", .FormatString = "n0"}
             StatementApprovalWarningDaysTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "StatementApprovalWarningDaysTextBox_Label", .Caption = "Statement Approval Warning Days:"}
-            StatementApprovalWarningDaysTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "StatementApprovalWarningDaysTextBox"}
+            StatementApprovalWarningDaysTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "StatementApprovalWarningDaysTextBox", .FormatString = "n0"}
             HeaderPanelTitleLabel = New RalnoRo.WinForms.Controls.Labels.Label With {.Font = Helpers.StyleHelper.GetFont(14, False, False), .ForeColor = Color.White, .Caption = "Client"}
             HeaderPanelSubTitleLabel = New RalnoRo.WinForms.Controls.Labels.Label With {.Font = Helpers.StyleHelper.GetFont(12, False, False), .ForeColor = Color.Yellow}
             HeaderPanelUserInfoLabel = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = RalnoRo.WinForms.Settings.WFSV.CurrentUser.DisplayName & " - " & RalnoRo.WinForms.Settings.WFSV.CurrentUser.UserRole, .AutoSize = False, .Font = Helpers.StyleHelper.GetFont(8.25F, False, False), .ForeColor = Color.White, .TextAlignment = ContentAlignment.TopRight}

@@ -51,21 +51,21 @@ Namespace ClientInvoice.Details
             SageInvoiceNoTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "SageInvoiceNoTextBox_Label", .Caption = "Sage Invoice No:"}
             SageInvoiceNoTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "SageInvoiceNoTextBox"}
             SalesOrderNoTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "SalesOrderNoTextBox_Label", .Caption = "Sales Order No:"}
-            SalesOrderNoTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "SalesOrderNoTextBox"}
+            SalesOrderNoTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "SalesOrderNoTextBox", .FormatString = "f0"}
             StatementDateTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "StatementDateTextBox_Label", .Caption = "Statement Date:"}
             StatementDateTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedDateTimeTextBox(Of Date?) With {.Name = "StatementDateTextBox"}
             StatementVersionNoTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "StatementVersionNoTextBox_Label", .Caption = "Statement Version No:"}
-            StatementVersionNoTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "StatementVersionNoTextBox"}
+            StatementVersionNoTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "StatementVersionNoTextBox", .FormatString = "n0"}
             ToDateTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "ToDateTextBox_Label", .Caption = "To Date:"}
             ToDateTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedDateTimeTextBox(Of Date?) With {.Name = "ToDateTextBox"}
             TotalPriceExcVATTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "TotalPriceExcVATTextBox_Label", .Caption = "Total Price Exc VAT:"}
-            TotalPriceExcVATTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "TotalPriceExcVATTextBox"}
+            TotalPriceExcVATTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "TotalPriceExcVATTextBox", .FormatString = "c2"}
             TotalPriceIncVATTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "TotalPriceIncVATTextBox_Label", .Caption = "Total Price Inc VAT:"}
-            TotalPriceIncVATTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "TotalPriceIncVATTextBox"}
+            TotalPriceIncVATTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "TotalPriceIncVATTextBox", .FormatString = "c2"}
             TotalPriceVATTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "TotalPriceVATTextBox_Label", .Caption = "Total Price VAT:"}
-            TotalPriceVATTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "TotalPriceVATTextBox"}
+            TotalPriceVATTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "TotalPriceVATTextBox", .FormatString = "c2"}
             VATRateTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "VATRateTextBox_Label", .Caption = "VAT Rate:"}
-            VATRateTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "VATRateTextBox"}
+            VATRateTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "VATRateTextBox", .FormatString = "n2"}
             FileListBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "FileListBox_Label", .Caption = "File:"}
             FileListBox = New RalnoRo.WinForms.Controls.ListBoxes.ListBox With {.Name = "FileListBox"}
             ApprovalMethodNameTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "ApprovalMethodNameTextBox_Label", .Caption = "Approval Method:"}

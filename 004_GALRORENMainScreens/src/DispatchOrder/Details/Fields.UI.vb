@@ -57,6 +57,7 @@ Namespace DispatchOrder.Details
             IsSpecifiedSerialNoCheckBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "IsSpecifiedSerialNoCheckBox_Label", .Caption = "Is Specified Serial No:"}
             IsSpecifiedSerialNoCheckBox = New RalnoRo.WinForms.Controls.CheckBoxes.CheckBox With {.Name = "IsSpecifiedSerialNoCheckBox"}
             LastDispatchedDateTimeTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "LastDispatchedDateTimeTextBox_Label", .Caption = "Last Dispatched Date Time:"}
+            LastDispatchedDateTimeTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedDateTimeTextBox(Of Date?) With {.Name = "LastDispatchedDateTimeTextBox"}
             NotesTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "NotesTextBox_Label", .Caption = "Notes:"}
             NotesTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "NotesTextBox"}
             OrderDateTimeDateTimePicker_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "OrderDateTimeDateTimePicker_Label", .Caption = "Order Date Time:"}
@@ -64,8 +65,9 @@ Namespace DispatchOrder.Details
             OwnerClientIDComboBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "OwnerClientIDComboBox_Label", .Caption = "Owner Client:"}
             OwnerClientIDComboBox = New RalnoRo.WinForms.Controls.ComboBoxes.ComboBox With {.Name = "OwnerClientIDComboBox"}
             PickedPercentTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "PickedPercentTextBox_Label", .Caption = "Picked Percent:"}
-            PickedPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "PickedPercentTextBox"}
+            PickedPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "PickedPercentTextBox", .FormatString = "n2"}
             PickingCompleteDateTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "PickingCompleteDateTextBox_Label", .Caption = "Picking Complete Date:"}
+            PickingCompleteDateTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedDateTimeTextBox(Of Date?) With {.Name = "PickingCompleteDateTextBox"}
             DispatchToAddressIDComboBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "DispatchToAddressIDComboBox_Label", .Caption = "Dispatch To Address:"}
             DispatchToAddressIDComboBox = New RalnoRo.WinForms.Controls.ComboBoxes.ComboBox With {.Name = "DispatchToAddressIDComboBox"}
             FileListBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "FileListBox_Label", .Caption = "File:"}

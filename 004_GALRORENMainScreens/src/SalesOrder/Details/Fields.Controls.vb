@@ -18,6 +18,9 @@ Namespace SalesOrder.Details
 
             ActualDeliveryDateTimeTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Actual Delivery Date Time:"}
             ActualDeliveryDateTimeTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            ActualDeliveryDateTimeTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedDateTimeTextBox(Of Date?) With {.Name = "ActualDeliveryDateTimeTextBox", .Height = 23}
+            ActualDeliveryDateTimeTextBox.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            ActualDeliveryDateTimeTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             ConsignmentClientNameTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Consignment Client Name:"}
             ConsignmentClientNameTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
             ConsignmentClientNameTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "ConsignmentClientNameTextBox", .Height = 23}
@@ -25,8 +28,14 @@ Namespace SalesOrder.Details
             ConsignmentClientNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             DeliveryPalletCountTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Delivery Pallet Count:"}
             DeliveryPalletCountTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            DeliveryPalletCountTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "DeliveryPalletCountTextBox", .FormatString = "n0", .Height = 23}
+            DeliveryPalletCountTextBox.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            DeliveryPalletCountTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             ExpectedPalletCountTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Expected Pallet Count:"}
             ExpectedPalletCountTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            ExpectedPalletCountTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "ExpectedPalletCountTextBox", .FormatString = "n0", .Height = 23}
+            ExpectedPalletCountTextBox.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            ExpectedPalletCountTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadWrite
             IsChargeableCheckBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Is Chargeable:"}
             IsChargeableCheckBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
             IsChargeableCheckBox = New RalnoRo.WinForms.Controls.CheckBoxes.CheckBox With {.Name = "IsChargeableCheckBox"}
@@ -49,6 +58,9 @@ Namespace SalesOrder.Details
             NonConformanceNotesTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             OrderDateTimeTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Order Date Time:"}
             OrderDateTimeTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            OrderDateTimeTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedDateTimeTextBox(Of Date?) With {.Name = "OrderDateTimeTextBox", .Height = 23}
+            OrderDateTimeTextBox.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            OrderDateTimeTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             OrderNotesTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Order Notes:"}
             OrderNotesTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
             OrderNotesTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "OrderNotesTextBox", .Height = 23}
@@ -73,6 +85,9 @@ Namespace SalesOrder.Details
             SalesOrderLoadIDSelector_Button.ControlPermissions.SecurityGroup = "Consignment Order Details"
             SalesOrderNoTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Sales Order No:"}
             SalesOrderNoTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            SalesOrderNoTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "SalesOrderNoTextBox", .FormatString = "f0", .Height = 23}
+            SalesOrderNoTextBox.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            SalesOrderNoTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             SalesOrderStatusNameTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Sales Order Status Name:"}
             SalesOrderStatusNameTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
             SalesOrderStatusNameTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "SalesOrderStatusNameTextBox", .Height = 23}
@@ -85,12 +100,24 @@ Namespace SalesOrder.Details
             SalesOrderTypeNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             ScheduledCollectionDateTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Scheduled Collection Date:"}
             ScheduledCollectionDateTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            ScheduledCollectionDateTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedDateTimeTextBox(Of Date?) With {.Name = "ScheduledCollectionDateTextBox", .Height = 23}
+            ScheduledCollectionDateTextBox.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            ScheduledCollectionDateTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             ScheduledDeliveryDateTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Scheduled Delivery Date:"}
             ScheduledDeliveryDateTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            ScheduledDeliveryDateTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedDateTimeTextBox(Of Date?) With {.Name = "ScheduledDeliveryDateTextBox", .Height = 23}
+            ScheduledDeliveryDateTextBox.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            ScheduledDeliveryDateTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             TransportCostTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Transport Cost:"}
             TransportCostTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            TransportCostTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "TransportCostTextBox", .FormatString = "c2", .Height = 23}
+            TransportCostTextBox.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            TransportCostTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadWrite
             UnloadedWeightTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Unloaded Weight:"}
             UnloadedWeightTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            UnloadedWeightTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "UnloadedWeightTextBox", .FormatString = "n2", .Height = 23}
+            UnloadedWeightTextBox.ControlPermissions.SecurityGroup = "Consignment Order Details"
+            UnloadedWeightTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             WeighbridgeTicketNameTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Weighbridge Ticket Name:"}
             WeighbridgeTicketNameTextBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Details"
             WeighbridgeTicketNameTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "WeighbridgeTicketNameTextBox", .Height = 23}
