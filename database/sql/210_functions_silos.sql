@@ -4781,14 +4781,6 @@ BEGIN
     END IF;
 END $$;
 
--- Silos/DestructionCertificate_Generate
-CREATE FUNCTION dbo."usp_processdestructioncertificate_generate"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionCertificate_Generate', NULL, NULL);
-END $$;
-
 -- Silos/DestructionCertificate_List
 CREATE TYPE dbo."usp_getdestructioncertificate_list_row" AS ("assetqty" integer, "assettypeid" integer, "assettypename" text, "certificatenotext" text, "consignmentclientid" integer, "consignmentclientname" text, "destroyeddate" date, "destructioncertificateid" integer, "weight" numeric, "signedtext" text, "trafficlightid" integer, "destructioncertificatestatusname" text, "destructioncertificatestatusid" integer, "salesorderno" integer);
 CREATE FUNCTION dbo."usp_getdestructioncertificate_list"("dbsearchtext" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "destroyeddatefrom" date DEFAULT NULL, "destroyeddateto" date DEFAULT NULL, "destructioncertificatestatusid" integer DEFAULT NULL, "salesorderno" integer DEFAULT NULL)
@@ -6742,14 +6734,6 @@ END $$;
 -- Overnight
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/Overnight
-CREATE FUNCTION dbo."usp_system_processovernight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessOvernight', NULL, NULL);
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- Permissions
 -- ----------------------------------------------------------------------------------------------------
@@ -8397,14 +8381,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_checkedinlist_row" LANGUAGE sql STABLE 
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_CheckedInRefresh
-CREATE FUNCTION dbo."usp_processsalesorderline_checkedinrefresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CheckedInRefresh', NULL, NULL);
-END $$;
-
 -- Silos/SalesOrderLine_CheckedInWebList
 CREATE TYPE dbo."usp_getsalesorderline_checkedinweblist_row" AS ("assetserialno" text, "deliverypalletstocklocationname" text, "salesorderlineid" integer, "trafficlightid" integer, "webuid" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_checkedinweblist"("deliverypalletstocklocationname" text DEFAULT NULL, "webuid" integer DEFAULT NULL)
@@ -9688,14 +9664,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_processinglist_row" LANGUAGE sql STABLE
       AND ($6 IS NULL OR t."servicecontractid" = $6)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_ProcessingRefresh
-CREATE FUNCTION dbo."usp_processsalesorderline_processingrefresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ProcessingRefresh', NULL, NULL);
-END $$;
 
 -- Silos/SalesOrderLine_ProcessingSearch
 CREATE TYPE dbo."usp_getsalesorderline_processingsearch_row" AS ("assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "manufacturername" text, "moduleserialno" text, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text);

@@ -96,3 +96,64 @@ BEGIN
     GET DIAGNOSTICS n = ROW_COUNT;
     RAISE NOTICE '% stock cage(s) counted', n;
 END $$;
+
+-- Silos/DestructionCertificate_Generate (job 546): the destroyed lines no certificate names yet get one unsigned
+-- certificate of destruction per consignment client, asset type, order and destruction date.
+CREATE FUNCTION dbo.usp_ProcessDestructionCertificate_Generate()
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE g record; v_certid integer; n integer := 0;
+BEGIN
+    FOR g IN SELECT l.ConsignmentClientID, l.AssetTypeID, l.SalesOrderID, l.DestroyedDate, array_agg(l.SalesOrderLineID) AS ids
+             FROM dbo.SalesOrderLine l WHERE coalesce(l.IsDestroyed, false) AND l.DestructionCertificateID IS NULL
+             GROUP BY l.ConsignmentClientID, l.AssetTypeID, l.SalesOrderID, l.DestroyedDate LOOP
+        INSERT INTO dbo.DestructionCertificate AS c (AssetQty, DestroyedQty, DestroyedDate, ConsignmentClientID, ClientID, AssetTypeID,
+                SalesOrderNo, DestructionCertificateStatusID, IsUnsigned, IsSigned, TrafficLightID, EWCCode)
+        VALUES (cardinality(g.ids), cardinality(g.ids), g.DestroyedDate, g.ConsignmentClientID, g.ConsignmentClientID, g.AssetTypeID,
+                (SELECT o.SalesOrderNo FROM dbo.SalesOrder o WHERE o.SalesOrderID = g.SalesOrderID), 1, true, false, 2,
+                (SELECT t.EWCCode FROM dbo.AssetType t WHERE t.AssetTypeID = g.AssetTypeID))
+        RETURNING c.DestructionCertificateID INTO v_certid;
+        UPDATE dbo.DestructionCertificate c SET CertificateNo = v_certid, CertificateNoText = 'DC' || lpad(v_certid::text, 6, '0')
+        WHERE c.DestructionCertificateID = v_certid;
+        UPDATE dbo.SalesOrderLine l SET DestructionCertificateID = v_certid, HasDestructionCertificateID = v_certid,
+               DestructionCertificateNoText = 'DC' || lpad(v_certid::text, 6, '0')
+        WHERE l.SalesOrderLineID = ANY (g.ids);
+        n := n + 1;
+    END LOOP;
+    RAISE NOTICE '% certificate(s) of destruction generated', n;
+END $$;
+
+-- Silos/SalesOrderLine_CheckedInRefresh (job 543): each order's counts of lines checked in and not, and whether
+-- all are.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CheckedInRefresh()
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE n integer;
+BEGIN
+    UPDATE dbo.SalesOrder o SET SalesOrderLineCheckedInCount = c.checkedin, SalesOrderLineNotCheckedInCount = c.lines - c.checkedin,
+           IsCheckedIn = c.lines > 0 AND c.checkedin = c.lines, IsNotCheckedIn = NOT (c.lines > 0 AND c.checkedin = c.lines)
+    FROM (SELECT s.SalesOrderID, count(l.SalesOrderLineID)::int AS lines, count(l.CheckedInDate)::int AS checkedin
+          FROM dbo.SalesOrder s LEFT JOIN dbo.SalesOrderLine l ON l.SalesOrderID = s.SalesOrderID GROUP BY s.SalesOrderID) c
+    WHERE o.SalesOrderID = c.SalesOrderID;
+    GET DIAGNOSTICS n = ROW_COUNT;
+    RAISE NOTICE '% order(s) counted', n;
+END $$;
+
+-- Silos/SalesOrderLine_ProcessingRefresh (job 545): a checked-in line whose service steps are all processed has
+-- its processing complete, on the date of its last step.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_ProcessingRefresh()
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE n integer;
+BEGIN
+    UPDATE dbo.SalesOrderLine l SET HasProcessingComplete = p.done, CompositeProcessingCompleteDate = CASE WHEN p.done THEN p.last END
+    FROM (SELECT i.SalesOrderLineID, bool_and(i.ProcessedDateTime IS NOT NULL) AS done, max(i.ProcessedDateTime)::date AS last
+          FROM dbo.AssetServiceItem i GROUP BY i.SalesOrderLineID) p
+    WHERE l.SalesOrderLineID = p.SalesOrderLineID AND l.CheckedInDate IS NOT NULL
+      AND (l.HasProcessingComplete IS DISTINCT FROM p.done);
+    GET DIAGNOSTICS n = ROW_COUNT;
+    RAISE NOTICE '% line(s) changed processing', n;
+END $$;
+
+-- Silos/Overnight (job 614): the system's current date and time (Config.CurrentDateTime) moves on.
+CREATE FUNCTION dbo.usp_System_ProcessOvernight()
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.Config SET CurrentDateTime = localtimestamp
+$$;
