@@ -100,8 +100,8 @@ Public Class SchedulerTests
   End Function
 
   ''' <summary>
-  ''' A job a screen queues (DBSchedule_Immediate, as ClientInvoice.List does) is run once by the scheduler
-  ''' stand-in with the request's parameter text, and logged; a second pass finds nothing left to run.
+  ''' A job a screen queues (DBSchedule_Immediate, as ClientInvoice.List does) and a daily schedule that has
+  ''' fallen due are run once by the scheduler stand-in and logged; a second pass finds nothing left to run.
   ''' </summary>
   <Fact>
   Public Sub SchedulerStandInRunsTheQueuedJobOnce()
@@ -110,14 +110,21 @@ Public Class SchedulerTests
     Dim queued = dal.DBSchedule_Immediate.Execute(DBScheduleJobDef.ExecProcConfigSetIsFullValbeTroClientAssetImport, "{""isOvernight"":true}")
     Assert.True(queued.Success, queued.ExtendedErrorMessage)
     Dim jobID = CInt(DBScheduleJob.ExecProcConfigSetIsFullValbeTroClientAssetImportdrgthnserverDRGTHN)
+    Dim overnightID = CInt(DBScheduleJob.ExecProcOvernightdrgthnserverDRGTHN)
+    Scalar("UPDATE dbo.Config SET CurrentDateTime = NULL")
+    Scalar("INSERT INTO dbo.DBSchedule (ScheduleID, ScheduleName, JobDefID, ScheduleTime) VALUES (1, 'Overnight', @p0, TIME '00:00')", CInt(DBScheduleJobDef.ExecProcOvernight))
 
     Dim output = RunScheduler()
 
     Assert.Contains($"job {jobID} Success", output)
+    Assert.Contains($"job {overnightID} Success", output)
+    Assert.NotEqual(DBNull.Value, Scalar("SELECT CurrentDateTime FROM dbo.Config"))
     Assert.True(CBool(Scalar("SELECT IsFullValbeTroClientAssetImport FROM dbo.Config")))
     Assert.Equal(1, CInt(Scalar("SELECT count(*) FROM dbo.EventLog WHERE JobID = @p0 AND EventStatusID = @p1", jobID, CInt(EventStatus.Success))))
     Scalar("UPDATE dbo.Config SET IsFullValbeTroClientAssetImport = false")
-    Assert.DoesNotContain($"job {jobID}", RunScheduler())
+    Dim again = RunScheduler()
+    Assert.DoesNotContain($"job {jobID}", again)
+    Assert.DoesNotContain($"job {overnightID}", again)
     Assert.False(CBool(Scalar("SELECT IsFullValbeTroClientAssetImport FROM dbo.Config")))
     Dim unknown = dal.DBSchedule_Immediate.Execute(99999)
     Assert.False(unknown.Success)

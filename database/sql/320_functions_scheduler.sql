@@ -129,18 +129,28 @@ BEGIN
     WHERE j.JobID = v_jobid;
 END $$;
 
--- Silos/DBScheduleJob_TaskList: the queued tasks whose time has come and that have not run yet.
+-- A schedule (DBSchedule row of a job definition) with a ScheduleTime falls due at that time each day.
+ALTER TABLE dbo.DBSchedule ADD COLUMN IF NOT EXISTS ScheduleTime time;
+
+-- Silos/DBScheduleJob_TaskList: the tasks whose time has come and that have not run yet: the queued ones and
+-- today's run of each daily schedule.
 CREATE TYPE dbo."usp_system_getdbschedulejob_tasklist_row" AS ("iscancelonerror" boolean, "isimmediate" boolean, "jobid" integer, "parametertext" text, "scheduledatetime" timestamp, "scheduleid" integer, "schedulename" text, "schedulerid" integer, "jobdefid" integer, "schedulername" text);
 CREATE FUNCTION dbo.usp_System_GetDBScheduleJob_TaskList(SchedulerID integer DEFAULT NULL)
 RETURNS SETOF dbo.usp_system_getdbschedulejob_tasklist_row LANGUAGE sql STABLE AS $$
-    SELECT false, q.IsImmediate, q.JobID, q.ParameterText, q.ScheduleDateTime, NULL::integer, NULL::text,
-           j.SchedulerID, j.JobDefID, s.SchedulerName
-    FROM dbo.DBScheduleJobQueue q
-    JOIN dbo.DBScheduleJob j ON j.JobID = q.JobID
-    LEFT JOIN dbo.DBScheduler s ON s.SchedulerID = j.SchedulerID
-    WHERE q.ScheduleDateTime <= localtimestamp AND ($1 IS NULL OR j.SchedulerID = $1)
-      AND NOT EXISTS (SELECT 1 FROM dbo.EventLog e WHERE e.JobID = q.JobID AND e.ScheduleDateTime = q.ScheduleDateTime)
-    ORDER BY q.ScheduleDateTime, q.DBScheduleJobQueueID
+    SELECT t.* FROM (
+        SELECT false, q.IsImmediate, q.JobID, q.ParameterText, q.ScheduleDateTime, NULL::integer, NULL::text,
+               j.SchedulerID, j.JobDefID, (SELECT s.SchedulerName FROM dbo.DBScheduler s WHERE s.SchedulerID = j.SchedulerID)
+        FROM dbo.DBScheduleJobQueue q JOIN dbo.DBScheduleJob j ON j.JobID = q.JobID
+        WHERE q.ScheduleDateTime <= localtimestamp
+        UNION ALL
+        SELECT d.IsCancelOnError, false, j.JobID, NULL, current_date + d.ScheduleTime, d.ScheduleID, d.ScheduleName,
+               j.SchedulerID, j.JobDefID, (SELECT s.SchedulerName FROM dbo.DBScheduler s WHERE s.SchedulerID = j.SchedulerID)
+        FROM dbo.DBSchedule d
+        JOIN LATERAL (SELECT * FROM dbo.DBScheduleJob x WHERE x.JobDefID = d.JobDefID ORDER BY x.JobID LIMIT 1) j ON true
+        WHERE d.ScheduleTime IS NOT NULL AND current_date + d.ScheduleTime <= localtimestamp) t
+    WHERE ($1 IS NULL OR t.schedulerid = $1)
+      AND NOT EXISTS (SELECT 1 FROM dbo.EventLog e WHERE e.JobID = t.jobid AND e.ScheduleDateTime = t.scheduledatetime)
+    ORDER BY t.scheduledatetime, t.jobid
 $$;
 
 -- Silos/DBScheduleJob_IsBlackOutTime: whether the local time lies in the job's blackout time (BlackOutTimeFrom
