@@ -573,14 +573,6 @@ RETURNS SETOF dbo."usp_getasset_query_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."assetid"
 $$;
 
--- Silos/Asset_Refresh
-CREATE FUNCTION dbo."usp_processasset_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_Refresh', NULL, NULL);
-END $$;
-
 -- Silos/Asset_Search
 CREATE TYPE dbo."usp_getasset_search_row" AS ("assetid" integer, "assettypename" text, "assetfullname" text, "assetserialno" text, "trafficlightid" integer, "ownerclientname" text, "assetmodelname" text, "manufacturername" text, "badgeclientname" text, "assetstatusname" text, "locationid" integer, "isinstock" boolean, "salesorderlineid" integer, "simimeino" text, "simrecoveredynanswerid" integer, "stockcagestocklocationname" text, "issimrecoveryatdestruction" boolean);
 CREATE FUNCTION dbo."usp_getasset_search"("dbsearchtext" text DEFAULT NULL, "assetid" integer DEFAULT NULL)

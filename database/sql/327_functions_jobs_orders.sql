@@ -157,3 +157,22 @@ CREATE FUNCTION dbo.usp_System_ProcessOvernight()
 RETURNS void LANGUAGE sql AS $$
     UPDATE dbo.Config SET CurrentDateTime = localtimestamp
 $$;
+
+-- Silos/Asset_Refresh (job 541): each asset takes its latest order line's order, place and state (in stock, stock
+-- cage, consignment client, location, status).
+CREATE FUNCTION dbo.usp_ProcessAsset_Refresh()
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE n integer;
+BEGIN
+    UPDATE dbo.Asset a SET SalesOrderLineID = l.SalesOrderLineID, SalesOrderID = l.SalesOrderID, IsInStock = coalesce(l.IsInStock, false),
+           StockCageStockLocationID = l.StockCageStockLocationID, ConsignmentClientID = coalesce(l.ConsignmentClientID, a.ConsignmentClientID),
+           LocationID = coalesce(l.LocationID, a.LocationID), AssetStatusID = coalesce(l.AssetStatusID, a.AssetStatusID)
+    FROM (SELECT DISTINCT ON (x.AssetID) x.* FROM dbo.SalesOrderLine x WHERE x.AssetID IS NOT NULL
+          ORDER BY x.AssetID, x.CheckedInDate DESC NULLS LAST, x.SalesOrderLineID DESC) l
+    WHERE a.AssetID = l.AssetID
+      AND (a.SalesOrderLineID, a.SalesOrderID, a.IsInStock, a.StockCageStockLocationID, a.ConsignmentClientID, a.LocationID, a.AssetStatusID)
+          IS DISTINCT FROM (l.SalesOrderLineID, l.SalesOrderID, coalesce(l.IsInStock, false), l.StockCageStockLocationID,
+                            coalesce(l.ConsignmentClientID, a.ConsignmentClientID), coalesce(l.LocationID, a.LocationID), coalesce(l.AssetStatusID, a.AssetStatusID));
+    GET DIAGNOSTICS n = ROW_COUNT;
+    RAISE NOTICE '% asset(s) refreshed', n;
+END $$;
