@@ -37,7 +37,7 @@ fi
 [ "$STOP" = 1 ] && exit 0
 [ -x /usr/sbin/sshd ] || { echo "sftp.sh: /usr/sbin/sshd not found; install openssh-server" >&2; exit 1; }
 
-id "$SFTP_USER" >/dev/null 2>&1 || useradd --system --no-create-home --home-dir /nonexistent --shell /usr/sbin/nologin "$SFTP_USER"
+id "$SFTP_USER" >/dev/null 2>&1 || useradd --system --no-create-home --home-dir /nonexistent --shell /usr/sbin/nologin "$SFTP_USER" || id "$SFTP_USER" >/dev/null
 echo "$SFTP_USER:$SFTP_PASSWORD" | chpasswd
 mkdir -p "$DIR/files" /run/sshd
 chown "$SFTP_USER" "$DIR/files"
