@@ -3084,14 +3084,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_palletstorage_row" LANGUAGE sql STAB
     ORDER BY t."clientinvoicelineid"
 $$;
 
--- Silos/ClientInvoiceLine_Refresh
-CREATE FUNCTION dbo."usp_processclientinvoiceline_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_Refresh', NULL, NULL);
-END $$;
-
 -- Silos/ClientInvoiceLine_Summary
 CREATE TYPE dbo."usp_getclientinvoiceline_summary_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientprice" numeric, "clientpriceid" integer, "clientpriceref" text, "hasclientprice" boolean, "hasclientpriceorfutureprocesseddate" boolean, "hasnoclientprice" boolean, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "processeddate" date, "smartmetergroupid" integer, "smartmetergroupname" text, "trafficlightid" integer, "clientinvoiceid" integer, "markuppercent" numeric, "invoiceref" text, "totalpriceexcvat" numeric, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_summary"("processedfromdate" date DEFAULT NULL, "processedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, "hasclientprice" boolean DEFAULT NULL, "hasnoclientprice" boolean DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL)

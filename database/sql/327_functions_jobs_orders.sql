@@ -176,3 +176,12 @@ BEGIN
     GET DIAGNOSTICS n = ROW_COUNT;
     RAISE NOTICE '% asset(s) refreshed', n;
 END $$;
+
+-- Silos/ClientInvoiceLine_Refresh (job 714, Pending Invoice Lines' recalculation): every invoice line not on an
+-- approved statement, recalculated by the client price refresh (which adds the activity lines still missing).
+CREATE FUNCTION dbo.usp_ProcessClientInvoiceLine_Refresh()
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.usp_ProcessClientInvoiceLine_ClientPriceRefresh(NULL);
+    RAISE NOTICE '% invoice line(s)', (SELECT count(*) FROM dbo.ClientInvoiceLine);
+END $$;
