@@ -400,14 +400,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_MergeDuplicateAll', NULL, NULL);
 END $$;
 
--- Silos/Asset_Refresh
-CREATE FUNCTION dbo."usp_processasset_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_Refresh', NULL, NULL);
-END $$;
-
 -- Silos/Asset_Web
 CREATE TYPE dbo."usp_getasset_web_row" AS ("assetfullname" text, "assetid" integer, "assetmatchtypename" text, "assetmatchtypetrafficlightid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "servicecontractname" text, "ownerclientname" text, "salesorderno" integer, "webuid" integer, "issalesorderlinevisible" boolean, "dispatchorderno" integer, "trafficlightid" integer);
 CREATE FUNCTION dbo."usp_getasset_web"("assetid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
@@ -2207,14 +2199,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_kgdestroyed_row" LANGUAGE sql STABLE
     ORDER BY t."clientinvoicelineid"
 $$;
 
--- Silos/ClientInvoiceLine_Refresh
-CREATE FUNCTION dbo."usp_processclientinvoiceline_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_Refresh', NULL, NULL);
-END $$;
-
 -- Silos/ClientInvoiceLine_Summary
 CREATE TYPE dbo."usp_getclientinvoiceline_summary_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientprice" numeric, "clientpriceid" integer, "clientpriceref" text, "hasclientprice" boolean, "hasclientpriceorfutureprocesseddate" boolean, "hasnoclientprice" boolean, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "processeddate" date, "smartmetergroupid" integer, "smartmetergroupname" text, "trafficlightid" integer, "clientinvoiceid" integer, "markuppercent" numeric, "invoiceref" text, "totalpriceexcvat" numeric, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_summary"("processedfromdate" date DEFAULT NULL, "processedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, "hasclientprice" boolean DEFAULT NULL, "hasnoclientprice" boolean DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL)
@@ -3568,14 +3552,6 @@ BEGIN
     ELSE
         UPDATE dbo."destructioncertificate" AS t SET "assetfilerefid" = $1, "certificatefilerefid" = $2 WHERE t."destructioncertificateid" = $3;
     END IF;
-END $$;
-
--- Silos/DestructionCertificate_Generate
-CREATE FUNCTION dbo."usp_processdestructioncertificate_generate"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDestructionCertificate_Generate', NULL, NULL);
 END $$;
 
 -- Silos/DestructionCertificate_WebList
@@ -5126,14 +5102,6 @@ END $$;
 -- Overnight
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/Overnight
-CREATE FUNCTION dbo."usp_system_processovernight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessOvernight', NULL, NULL);
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- Permissions
 -- ----------------------------------------------------------------------------------------------------
@@ -6226,14 +6194,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_checkineditor_row" LANGUAGE sql STABLE 
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_CheckedInRefresh
-CREATE FUNCTION dbo."usp_processsalesorderline_checkedinrefresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CheckedInRefresh', NULL, NULL);
-END $$;
-
 -- Silos/SalesOrderLine_CheckedInWebList
 CREATE TYPE dbo."usp_getsalesorderline_checkedinweblist_row" AS ("assetserialno" text, "deliverypalletstocklocationname" text, "salesorderlineid" integer, "trafficlightid" integer, "webuid" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_checkedinweblist"("deliverypalletstocklocationname" text DEFAULT NULL, "webuid" integer DEFAULT NULL)
@@ -7142,14 +7102,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_processinglist_row" LANGUAGE sql STABLE
       AND ($6 IS NULL OR t."servicecontractid" = $6)
     ORDER BY t."salesorderlineid"
 $$;
-
--- Silos/SalesOrderLine_ProcessingRefresh
-CREATE FUNCTION dbo."usp_processsalesorderline_processingrefresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ProcessingRefresh', NULL, NULL);
-END $$;
 
 -- Silos/SalesOrderLine_ProcessingStocktakeAssetList
 CREATE TYPE dbo."usp_getsalesorderline_processingstocktakeassetlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetreportstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "stockcageresortdate" date);
