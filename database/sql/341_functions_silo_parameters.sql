@@ -34,22 +34,6 @@ RETURNS SETOF dbo."usp_getassetprecheckin_list_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."assetprecheckinid"
 $$;
 
--- Silos/AssetServiceFile
-CREATE TYPE dbo."usp_getassetservicefile_row" AS ("assetservicefileid" integer, "assetserviceitemid" integer, "lastupdatedtext" text, "filerefid" integer, "clientid" integer, "filesizemb" numeric, "filereffullname" text);
-CREATE FUNCTION dbo."usp_getassetservicefile"("assetserviceitemid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetservicefile_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetservicefileid",
-           t."assetserviceitemid",
-           t."lastupdatedtext",
-           t."filerefid",
-           t."clientid",
-           t."filesizemb",
-           t."filereffullname"
-    FROM dbo."assetservicefile" t
-    WHERE ($1 IS NULL OR t."assetserviceitemid" = $1)
-    ORDER BY t."assetservicefileid"
-$$;
-
 -- Silos/ClientInvoiceLine_MonthlyFee
 CREATE TYPE dbo."usp_getclientinvoiceline_monthlyfee_row" AS ("clientinvoiceid" integer, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "clientprice" numeric);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_monthlyfee"("clientinvoiceid" integer DEFAULT NULL)
