@@ -6802,17 +6802,6 @@ RETURNS SETOF dbo."usp_getpicklistitem_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."picklistitemid"
 $$;
 
--- Silos/PickListItem_DispatchOrderStockLocation
-CREATE TYPE dbo."usp_getpicklistitem_dispatchorderstocklocation_row" AS ("itemstocklocationname" text, "alldispatchorderassetcount" integer);
-CREATE FUNCTION dbo."usp_getpicklistitem_dispatchorderstocklocation"("itemstocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getpicklistitem_dispatchorderstocklocation_row" LANGUAGE sql STABLE AS $$
-    SELECT t."itemstocklocationname",
-           t."alldispatchorderassetcount"
-    FROM dbo."picklistitem" t
-    WHERE ($1 IS NULL OR upper(t."itemstocklocationname") = upper($1))
-    ORDER BY t."picklistitemid"
-$$;
-
 -- Silos/PickListItem_List
 CREATE TYPE dbo."usp_getpicklistitem_list_row" AS ("fromstocklocationname" text, "itemstocklocationid" integer, "itemstocklocationname" text, "lastupdatedtext" text, "picklistid" integer, "picklistitemid" integer, "picklistitemstatusname" text, "trafficlightid" integer, "ishandlingunit" boolean, "isstockcage" boolean, "isoutbound" boolean, "isaborted" boolean, "ismissing" boolean, "picklistitemstatusid" integer, "isdispatchpallet" boolean, "isdeliverypallet" boolean, "salesorderid" integer);
 CREATE FUNCTION dbo."usp_getpicklistitem_list"("picklistid" integer DEFAULT NULL, "picklistitemstatusid" integer DEFAULT NULL)

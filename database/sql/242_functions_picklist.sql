@@ -1,8 +1,9 @@
 -- Transfer lists (issue 18, Silos/PickList_*, PickListItem_*): stock items (cages, handling units, pallets)
--- listed to go from one warehouse to another. Open: items are added; Confirm: the items are Outbound; at the
--- other end each item is Received (or comes Unexpected, or is marked Missing/Aborted); Complete: the
--- received items stand at the list's destination and the outbound ones left are Missing. Cancel ends an
--- open list, Abort a confirmed one. Each has its Undo. Messages starting with '*' are shown to the user.
+-- listed to go from one warehouse to another. Open: items are added; Confirm: the list and its items are
+-- Outbound; at the other end each item is Received (or comes Unexpected, or is marked Missing/Aborted), and
+-- the list is Inbound once one has come; Complete: the received items stand at the list's destination and
+-- the outbound ones left are Missing. Cancel ends an open list without items, Abort an open list with items
+-- (as the details screen offers them). Each has its Undo. Messages starting with '*' are shown to the user.
 -- 210_functions_silos.sql leaves these procedures to this file.
 
 -- When a list was cancelled is text, as the screens read it (the generated table took it for a flag).
@@ -19,24 +20,25 @@ END $$;
 CREATE FUNCTION dbo.picklist_calctotals(picklistid integer) RETURNS void LANGUAGE sql AS $$
     UPDATE dbo.picklist p SET
         pickliststatusname = CASE WHEN p.iscancelled THEN 'Cancelled' WHEN p.isaborted THEN 'Aborted' WHEN p.iscomplete THEN 'Complete'
-            WHEN p.isoutbound THEN 'Outbound' ELSE 'Open' END,
-        isopen = NOT (coalesce(p.iscancelled, false) OR coalesce(p.isaborted, false) OR coalesce(p.iscomplete, false) OR coalesce(p.isoutbound, false)),
-        isnotcomplete = NOT coalesce(p.iscomplete, false), isnotcancelled = NOT coalesce(p.iscancelled, false),
-        isnotaborted = NOT coalesce(p.isaborted, false),
-        islocked = coalesce(p.iscancelled, false) OR coalesce(p.isaborted, false) OR coalesce(p.iscomplete, false),
+            WHEN p.confirmedtext IS NULL THEN 'Open' WHEN r.received THEN 'Inbound' ELSE 'Outbound' END,
+        isopen = p.confirmedtext IS NULL AND NOT (p.iscancelled OR p.isaborted OR p.iscomplete),
+        isoutbound = p.confirmedtext IS NOT NULL AND NOT (p.iscancelled OR p.isaborted OR p.iscomplete OR r.received),
+        isinbound = p.confirmedtext IS NOT NULL AND NOT (p.iscancelled OR p.isaborted OR p.iscomplete) AND r.received,
+        isnotcomplete = NOT p.iscomplete, isnotcancelled = NOT p.iscancelled, isnotaborted = NOT p.isaborted, islocked = false,
         haspicklistitem = EXISTS (SELECT 1 FROM dbo.picklistitem i WHERE i.picklistid = p.picklistid),
         picklistitem_stockcagecount = (SELECT count(*)::int FROM dbo.picklistitem i WHERE i.picklistid = p.picklistid AND i.isstockcage),
         picklistitem_handlingunitcount = (SELECT count(*)::int FROM dbo.picklistitem i WHERE i.picklistid = p.picklistid AND i.ishandlingunit),
         picklistitem_deliverypalletcount = (SELECT count(*)::int FROM dbo.picklistitem i WHERE i.picklistid = p.picklistid AND i.isdeliverypallet),
         picklistitem_dispatchpalletcount = (SELECT count(*)::int FROM dbo.picklistitem i WHERE i.picklistid = p.picklistid AND i.isdispatchpallet),
         lastupdatedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
+    FROM (SELECT EXISTS (SELECT 1 FROM dbo.picklistitem i WHERE i.picklistid = $1 AND i.picklistitemstatusid IN (2, 3)) AS received) r
     WHERE p.picklistid = $1;
     UPDATE dbo.picklistitem i SET isaborted = coalesce(i.picklistitemstatusid = 5, false),
         ismissing = coalesce(i.picklistitemstatusid = 4, false), isoutbound = coalesce(i.picklistitemstatusid = 1, false)
     WHERE i.picklistid = $1;
 $$;
 
--- The list of that ID, refused unless it is in one of the states given.
+-- The list of that ID, refused unless it is open (IsOpen) or confirmed and not ended (IsOutbound).
 CREATE FUNCTION dbo.picklist_check(picklistid integer, isopen boolean, isoutbound boolean) RETURNS dbo.picklist LANGUAGE plpgsql AS $$
 DECLARE p dbo.picklist;
 BEGIN
@@ -45,19 +47,17 @@ BEGIN
     IF p.picklistid IS NULL THEN
         RAISE EXCEPTION '*Transfer List % does not exist', $1;
     END IF;
-    IF NOT ((coalesce($2, false) AND p.isopen) OR (coalesce($3, false) AND coalesce(p.isoutbound, false) AND NOT p.islocked)) THEN
+    IF NOT ((coalesce($2, false) AND p.isopen) OR (coalesce($3, false) AND (p.isoutbound OR p.isinbound))) THEN
         RAISE EXCEPTION '*Transfer List % is %', coalesce(p.picklistref, p.picklistid::text), p.pickliststatusname;
     END IF;
     RETURN p;
 END $$;
 
--- Adds (or changes) an item of an open list by its name.
-CREATE FUNCTION dbo.usp_SavePickListItem(picklistid integer DEFAULT NULL, INOUT picklistitemid integer DEFAULT NULL,
-        itemstocklocationname text DEFAULT NULL)
+-- Adds (or changes) an item of a list by its name; the item's ID comes back.
+CREATE FUNCTION dbo.picklistitem_save(picklistid integer, picklistitemid integer, itemstocklocationname text) RETURNS integer
 LANGUAGE plpgsql AS $$
-DECLARE s dbo.stocklocation;
+DECLARE s dbo.stocklocation; v_id integer := nullif($2, 0);
 BEGIN
-    PERFORM dbo.picklist_check($1, true, false);
     SELECT * INTO s FROM dbo.stocklocation x WHERE upper(x.stocklocationname) = upper(btrim($3)) AND x.stocklocationtypeid IN (2, 3, 7, 8);
     IF s.stocklocationid IS NULL THEN
         RAISE EXCEPTION '*Stock item ''%'' does not exist', $3;
@@ -66,16 +66,25 @@ BEGIN
                AND i.picklistitemid IS DISTINCT FROM $2) THEN
         RAISE EXCEPTION '*''%'' is already on this Transfer List', s.stocklocationname;
     END IF;
-    IF coalesce($2, 0) = 0 THEN
-        INSERT INTO dbo.picklistitem AS i (picklistid) VALUES ($1) RETURNING i.picklistitemid INTO usp_SavePickListItem.picklistitemid;
+    IF v_id IS NULL THEN
+        INSERT INTO dbo.picklistitem AS i (picklistid) VALUES ($1) RETURNING i.picklistitemid INTO v_id;
     END IF;
     UPDATE dbo.picklistitem i SET itemstocklocationid = s.stocklocationid, itemstocklocationname = s.stocklocationname,
         fromstocklocationname = (SELECT p.stocklocationname FROM dbo.stocklocation p WHERE p.stocklocationid = s.parentstocklocationid),
         isstockcage = s.stocklocationtypeid = 3, ishandlingunit = s.stocklocationtypeid = 7, isdeliverypallet = s.stocklocationtypeid = 2,
         isdispatchpallet = s.stocklocationtypeid = 8, isunexpected = false, picklistitemstatusid = NULL, salesorderid = s.salesorderid,
         lastupdatedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
-    WHERE i.picklistitemid = usp_SavePickListItem.picklistitemid;
+    WHERE i.picklistitemid = v_id;
     PERFORM dbo.picklist_calctotals($1);
+    RETURN v_id;
+END $$;
+
+CREATE FUNCTION dbo.usp_SavePickListItem(picklistid integer DEFAULT NULL, INOUT picklistitemid integer DEFAULT NULL,
+        itemstocklocationname text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    PERFORM dbo.picklist_check($1, true, false);
+    picklistitemid := dbo.picklistitem_save($1, $2, $3);
 END $$;
 
 CREATE FUNCTION dbo.usp_ProcessPickList_Confirm(picklistid integer DEFAULT NULL, undo boolean DEFAULT NULL)
@@ -87,14 +96,14 @@ BEGIN
             RAISE EXCEPTION '*Items of this Transfer List have been received already';
         END IF;
         UPDATE dbo.picklistitem i SET picklistitemstatusid = NULL WHERE i.picklistid = $1;
-        UPDATE dbo.picklist p SET isoutbound = false, confirmedtext = NULL WHERE p.picklistid = $1;
+        UPDATE dbo.picklist p SET confirmedtext = NULL WHERE p.picklistid = $1;
     ELSE
         PERFORM dbo.picklist_check($1, true, false);
         IF NOT EXISTS (SELECT 1 FROM dbo.picklistitem i WHERE i.picklistid = $1) THEN
             RAISE EXCEPTION '*The Transfer List has no items to confirm';
         END IF;
         UPDATE dbo.picklistitem i SET picklistitemstatusid = 1 WHERE i.picklistid = $1;
-        UPDATE dbo.picklist p SET isoutbound = true, confirmedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') WHERE p.picklistid = $1;
+        UPDATE dbo.picklist p SET confirmedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') WHERE p.picklistid = $1;
     END IF;
     PERFORM dbo.picklist_calctotals($1);
 END $$;
@@ -112,9 +121,7 @@ BEGIN
         IF NOT coalesce($3, false) THEN
             RAISE EXCEPTION '*''%'' is not on this Transfer List', $1;
         END IF;
-        UPDATE dbo.picklist p SET isoutbound = false WHERE p.picklistid = $4; -- Save takes items of open lists only
-        SELECT x.picklistitemid INTO v_id FROM dbo.usp_SavePickListItem($4, NULL, $1) x;
-        UPDATE dbo.picklist p SET isoutbound = true WHERE p.picklistid = $4;
+        v_id := dbo.picklistitem_save($4, NULL, $1);
         UPDATE dbo.picklistitem i SET picklistitemstatusid = 3, isunexpected = true WHERE i.picklistitemid = v_id;
     ELSIF (SELECT i.picklistitemstatusid FROM dbo.picklistitem i WHERE i.picklistitemid = v_id) IN (2, 3) THEN
         RAISE EXCEPTION '*''%'' has been received already', $1;
@@ -199,9 +206,13 @@ BEGIN
         IF NOT (SELECT coalesce(p.isaborted, false) FROM dbo.picklist p WHERE p.picklistid = $1) THEN
             RAISE EXCEPTION '*Transfer List % is not aborted', $1;
         END IF;
-        UPDATE dbo.picklistitem i SET picklistitemstatusid = 1 WHERE i.picklistid = $1 AND i.picklistitemstatusid = 5;
+        UPDATE dbo.picklistitem i SET picklistitemstatusid = CASE WHEN p.confirmedtext IS NULL THEN NULL ELSE 1 END
+        FROM dbo.picklist p WHERE p.picklistid = $1 AND i.picklistid = $1 AND i.picklistitemstatusid = 5;
     ELSE
-        PERFORM dbo.picklist_check($1, false, true);
+        PERFORM dbo.picklist_check($1, true, true);
+        IF NOT EXISTS (SELECT 1 FROM dbo.picklistitem i WHERE i.picklistid = $1) THEN
+            RAISE EXCEPTION '*The Transfer List has no items: cancel it instead';
+        END IF;
         UPDATE dbo.picklistitem i SET picklistitemstatusid = 5 WHERE i.picklistid = $1;
     END IF;
     UPDATE dbo.picklist p SET isaborted = NOT coalesce($2, false),
@@ -219,7 +230,7 @@ BEGIN
     IF coalesce($1, 0) = 0 THEN
         INSERT INTO dbo.picklist AS p (pickdate, addedtext) VALUES (current_date, to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
         RETURNING p.picklistid INTO usp_SavePickList.picklistid;
-    ELSIF (SELECT p.islocked FROM dbo.picklist p WHERE p.picklistid = $1) THEN
+    ELSIF (SELECT p.iscancelled OR p.isaborted OR p.iscomplete FROM dbo.picklist p WHERE p.picklistid = $1) THEN
         RAISE EXCEPTION '*A completed, cancelled or aborted Transfer List cannot be changed';
     END IF;
     UPDATE dbo.picklist p SET fromlocationid = $2, tolocationid = $3, fromstocklocationid = $4, notes = $5, tostocklocationid = $6,
@@ -227,3 +238,15 @@ BEGIN
     WHERE p.picklistid = usp_SavePickList.picklistid;
     PERFORM dbo.picklist_calctotals(usp_SavePickList.picklistid);
 END $$;
+
+-- Adding an item asks first when assets in it are on an outstanding dispatch order: their count.
+CREATE TYPE dbo.usp_getpicklistitem_dispatchorderstocklocation_row AS (itemstocklocationname text, alldispatchorderassetcount integer);
+CREATE FUNCTION dbo.usp_GetPickListItem_DispatchOrderStockLocation(itemstocklocationname text DEFAULT NULL)
+RETURNS SETOF dbo.usp_getpicklistitem_dispatchorderstocklocation_row LANGUAGE sql STABLE AS $$
+    SELECT s.stocklocationname, (SELECT count(*)::int FROM dbo.asset a
+            WHERE a.isinstock AND a.dispatchorderid IS NOT NULL AND (a.stockcagestocklocationid = s.stocklocationid
+                OR a.dispatchpalletstocklocationid = s.stocklocationid OR a.stockcagestocklocationid IN
+                    (SELECT c.stocklocationid FROM dbo.stocklocation c WHERE c.parentstocklocationid = s.stocklocationid)))
+    FROM dbo.stocklocation s
+    WHERE upper(s.stocklocationname) = upper(btrim($1)) AND s.stocklocationtypeid IN (2, 3, 7, 8)
+$$;
