@@ -12573,49 +12573,6 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_stocklocationlist_row" LANGUAGE
     ORDER BY t."stocktakestocklocationid"
 $$;
 
--- Silos/StocktakeStockLocation_StocktakeAssetCount
-CREATE TYPE dbo."usp_getstocktakestocklocation_stocktakeassetcount_row" AS ("pendingcount" integer, "stocktakestocklocationid" integer, "unexpectedcount" integer, "expectedcount" integer, "pendinginassetauditcount" integer, "foundinassetauditcount" integer, "expectedinvalidassetcount" integer, "pendinginvalidassetcount" integer);
-CREATE FUNCTION dbo."usp_getstocktakestocklocation_stocktakeassetcount"("stocktakestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakestocklocation_stocktakeassetcount_row" LANGUAGE sql STABLE AS $$
-    SELECT t."pendingcount",
-           t."stocktakestocklocationid",
-           t."unexpectedcount",
-           t."expectedcount",
-           t."pendinginassetauditcount",
-           t."foundinassetauditcount",
-           t."expectedinvalidassetcount",
-           t."pendinginvalidassetcount"
-    FROM dbo."stocktakestocklocation" t
-    WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
-    ORDER BY t."stocktakestocklocationid"
-$$;
-
--- Silos/StocktakeStockLocation_StocktakeItemCount
-CREATE TYPE dbo."usp_getstocktakestocklocation_stocktakeitemcount_row" AS ("pendingdeliverypalletcount" integer, "pendingdispatchpalletcount" integer, "pendinghandlingunitcount" integer, "pendingstockcagecount" integer, "stocktakestocklocationid" integer, "unexpecteddeliverypalletcount" integer, "unexpecteddispatchpalletcount" integer, "unexpectedhandlingunitcount" integer, "unexpectedstockcagecount" integer, "expectedindifferenthucount" integer, "expectedinunexpectedhucount" integer, "pendinginunexpectedhucount" integer, "pendinginpendinghucount" integer, "expecteddeliverypalletcount" integer, "expecteddispatchpalletcount" integer, "expectedhandlingunitcount" integer, "expectedstockcagecount" integer);
-CREATE FUNCTION dbo."usp_getstocktakestocklocation_stocktakeitemcount"("stocktakestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakestocklocation_stocktakeitemcount_row" LANGUAGE sql STABLE AS $$
-    SELECT t."pendingdeliverypalletcount",
-           t."pendingdispatchpalletcount",
-           t."pendinghandlingunitcount",
-           t."pendingstockcagecount",
-           t."stocktakestocklocationid",
-           t."unexpecteddeliverypalletcount",
-           t."unexpecteddispatchpalletcount",
-           t."unexpectedhandlingunitcount",
-           t."unexpectedstockcagecount",
-           t."expectedindifferenthucount",
-           t."expectedinunexpectedhucount",
-           t."pendinginunexpectedhucount",
-           t."pendinginpendinghucount",
-           t."expecteddeliverypalletcount",
-           t."expecteddispatchpalletcount",
-           t."expectedhandlingunitcount",
-           t."expectedstockcagecount"
-    FROM dbo."stocktakestocklocation" t
-    WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
-    ORDER BY t."stocktakestocklocationid"
-$$;
-
 -- Silos/StocktakeStockLocation_TempStockCageStockLocationID
 CREATE TYPE dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid_row" AS ("layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocktakestocklocationid" integer);
 CREATE FUNCTION dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid"("stocktakestocklocationid" integer DEFAULT NULL)

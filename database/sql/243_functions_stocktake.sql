@@ -253,3 +253,45 @@ BEGIN
         iscancelled = NOT coalesce($2, false), isnotcancelled = coalesce($2, false)
     WHERE t.stocktakeid = $1;
 END $$;
+
+-- Completing a cage or place asks about what is still pending: the counts, from its scanned rows.
+CREATE TYPE dbo.usp_getstocktakestocklocation_stocktakeassetcount_row AS (pendingcount integer, stocktakestocklocationid integer,
+    unexpectedcount integer, expectedcount integer, pendinginassetauditcount integer, foundinassetauditcount integer,
+    expectedinvalidassetcount integer, pendinginvalidassetcount integer);
+CREATE FUNCTION dbo.usp_GetStocktakeStockLocation_StocktakeAssetCount(stocktakestocklocationid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getstocktakestocklocation_stocktakeassetcount_row LANGUAGE sql STABLE AS $$
+    SELECT count(*) FILTER (WHERE a.stocktakeitemstatusid = 6)::int, l.stocktakestocklocationid,
+           count(*) FILTER (WHERE a.stocktakeitemstatusid = 2)::int, count(*) FILTER (WHERE a.stocktakeitemstatusid = 1)::int,
+           count(*) FILTER (WHERE a.stocktakeitemstatusid = 13)::int, count(*) FILTER (WHERE a.isallfoundinassetaudit)::int,
+           count(*) FILTER (WHERE a.stocktakeitemstatusid = 17)::int, count(*) FILTER (WHERE a.stocktakeitemstatusid = 19)::int
+    FROM dbo.stocktakestocklocation l LEFT JOIN dbo.stocktakeasset a ON a.stocktakestocklocationid = l.stocktakestocklocationid
+    WHERE l.stocktakestocklocationid = $1
+    GROUP BY l.stocktakestocklocationid
+$$;
+
+CREATE TYPE dbo.usp_getstocktakestocklocation_stocktakeitemcount_row AS (pendingdeliverypalletcount integer, pendingdispatchpalletcount integer,
+    pendinghandlingunitcount integer, pendingstockcagecount integer, stocktakestocklocationid integer, unexpecteddeliverypalletcount integer,
+    unexpecteddispatchpalletcount integer, unexpectedhandlingunitcount integer, unexpectedstockcagecount integer,
+    expectedindifferenthucount integer, expectedinunexpectedhucount integer, pendinginunexpectedhucount integer,
+    pendinginpendinghucount integer, expecteddeliverypalletcount integer, expecteddispatchpalletcount integer,
+    expectedhandlingunitcount integer, expectedstockcagecount integer);
+CREATE FUNCTION dbo.usp_GetStocktakeStockLocation_StocktakeItemCount(stocktakestocklocationid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getstocktakestocklocation_stocktakeitemcount_row LANGUAGE sql STABLE AS $$
+    SELECT count(*) FILTER (WHERE i.stocktakeitemstatusid = 6 AND NOT i.isnotdeliverypallet)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 6 AND i.isdispatchpallet)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 6 AND i.ishandlingunit)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 6 AND i.isstockcage)::int, l.stocktakestocklocationid,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 2 AND NOT i.isnotdeliverypallet)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 2 AND i.isdispatchpallet)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 2 AND i.ishandlingunit)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 2 AND i.isstockcage)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 7)::int, count(*) FILTER (WHERE i.stocktakeitemstatusid = 9)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 8)::int, count(*) FILTER (WHERE i.stocktakeitemstatusid = 12)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 1 AND NOT i.isnotdeliverypallet)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 1 AND i.isdispatchpallet)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 1 AND i.ishandlingunit)::int,
+           count(*) FILTER (WHERE i.stocktakeitemstatusid = 1 AND i.isstockcage)::int
+    FROM dbo.stocktakestocklocation l LEFT JOIN dbo.stocktakeitem i ON i.stocktakestocklocationid = l.stocktakestocklocationid
+    WHERE l.stocktakestocklocationid = $1
+    GROUP BY l.stocktakestocklocationid
+$$;
