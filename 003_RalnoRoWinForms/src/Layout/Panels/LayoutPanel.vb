@@ -93,7 +93,7 @@ Namespace Layout.Panels
                             Dim viewCell As ViewCell = viewRow.ViewCells(cellCounter)
                             ' Column styles are added in cell order, so cell index and column
                             ' index line up.
-                            rowPanel.ColumnStyles.Add(New ColumnStyle(viewCell.WidthSizeType, viewCell.Width))
+                            rowPanel.ColumnStyles.Add(New ColumnStyle(Fixed(viewCell.WidthSizeType), viewCell.Width))
                             If Not viewCell.Control Is Nothing _
                                 Then
                                 ' The cell's padding replaces the control's own padding only when
@@ -173,13 +173,22 @@ Namespace Layout.Panels
 #Region "Private Methods"
 
         ''' <summary>
+        ''' A view item sized AutoSize takes the size it names (a 41 high header row, a 30 wide button
+        ''' cell, the filter panel columns that the main form's collapse and expand switch by their
+        ''' width): the controls here report no size of their own to fit.
+        ''' </summary>
+        Private Shared Function Fixed(sizeType As SizeType) As SizeType
+            Return If(sizeType = SizeType.AutoSize, SizeType.Absolute, sizeType)
+        End Function
+
+        ''' <summary>
         ''' Each call adds one column style and one row style to the parent, sized from the view
         ''' item. The child is anchored on all sides so it fills its cell.
         ''' </summary>
         Private Function AddPanel(viewItem As BaseViewItem, parentViewPanel As LayoutPanel, Optional parentRowIndex As Integer? = 0, Optional parentColumnIndex As Integer? = 0, Optional panelRowCount As Integer? = 1, Optional panelColumnCount As Integer? = 1) As LayoutPanel
 
-            parentViewPanel.ColumnStyles.Add(New ColumnStyle(viewItem.WidthSizeType, viewItem.Width))
-            parentViewPanel.RowStyles.Add(New RowStyle(viewItem.HeightSizeType, viewItem.Height))
+            parentViewPanel.ColumnStyles.Add(New ColumnStyle(Fixed(viewItem.WidthSizeType), viewItem.Width))
+            parentViewPanel.RowStyles.Add(New RowStyle(Fixed(viewItem.HeightSizeType), viewItem.Height))
 
             Dim childPanel As New LayoutPanel() With {.RowCount = panelRowCount, .ColumnCount = panelColumnCount, .Anchor = (AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right)}
 
