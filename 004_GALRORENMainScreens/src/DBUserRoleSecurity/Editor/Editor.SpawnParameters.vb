@@ -2,7 +2,7 @@ Namespace DBUserRoleSecurity.Editor
    Public Class SpawnParameters
        Implements RalnoRo.WinForms.Interfaces.ISpawnParameters
 
-       Public Overloads Property HasSpawnCallValue As Boolean = False
+       Public Overloads Property HasSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasSpawnCallValue
        Public Property HasVisibleFilterSpawnCallValue As Boolean = False Implements RalnoRo.WinForms.Interfaces.ISpawnParameters.HasVisibleFilterSpawnCallValue
 
        Private _UserRoleSecurityID As Integer? = Nothing
