@@ -7908,22 +7908,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearConveyor', NULL, NULL);
 END $$;
 
--- Silos/SalesOrderLine_ClearLastForeignAssetDecisionByUID
-CREATE FUNCTION dbo."usp_processsalesorderline_clearlastforeignassetdecisionbyuid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearLastForeignAssetDecisionByUID', NULL, NULL);
-END $$;
-
--- Silos/SalesOrderLine_ClearLastRepatAssetDecisionByUID
-CREATE FUNCTION dbo."usp_processsalesorderline_clearlastrepatassetdecisionbyuid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearLastRepatAssetDecisionByUID', NULL, NULL);
-END $$;
-
 -- Silos/SalesOrderLine_ConveyorList
 CREATE TYPE dbo."usp_getsalesorderline_conveyorlist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientname" text, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "servicecontractname" text, "trafficlightid" integer, "salesorderlineid" integer, "deliverypalletstocklocationname" text, "checkedindatetime" timestamp, "assetid" integer, "conveyorstocklocationname" text, "modelgroupname" text, "compositeownerclientname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_conveyorlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)
@@ -10162,14 +10146,6 @@ RETURNS SETOF dbo."usp_getsalesordertransferline_list_row" LANGUAGE sql STABLE A
       AND ($2 IS NULL OR t."assettypeid" = $2)
     ORDER BY t."salesordertransferlineid"
 $$;
-
--- Silos/SalesOrderTransferLine_ServiceContractID
-CREATE FUNCTION dbo."usp_processsalesordertransferline_servicecontractid"("salesorderid" integer DEFAULT NULL, INOUT "salesordertransferlinecount" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderTransferLine_ServiceContractID', NULL, '@SalesOrderID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderTransferLineCount=' || coalesce($2::text, 'NULL'));
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderTransferLineImport

@@ -9,6 +9,26 @@ ALTER TABLE dbo.repatassetactionimport ADD COLUMN IF NOT EXISTS "RowNo" integer,
     ADD COLUMN IF NOT EXISTS "AssetSerialNo" varchar(25), ADD COLUMN IF NOT EXISTS "IsValid" boolean,
     ADD COLUMN IF NOT EXISTS "ErrorMessage" varchar(1000), ADD COLUMN IF NOT EXISTS "RepatAssetActionID" integer;
 
+-- The program's user of this session (the login role is the user's name with the GALROREN_ prefix).
+CREATE FUNCTION dbo.CurrentDBUserID()
+RETURNS integer LANGUAGE sql STABLE AS $$
+    SELECT u.dbuserid FROM dbo.dbuser u WHERE lower('galroren_' || u.username) = lower(session_user) LIMIT 1
+$$;
+
+-- Before a batch of decisions the user's last-decision marks are cleared; each decision marks its line as the
+-- user's last one, which the review screens list.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_ClearLastRepatAssetDecisionByUID()
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.salesorderline l SET iscompositelastrepatassetdecision = false
+    WHERE l.compositerepatassetdecisionbyuid = dbo.CurrentDBUserID() AND l.iscompositelastrepatassetdecision;
+$$;
+
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_ClearLastForeignAssetDecisionByUID()
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.salesorderline l SET islastforeignassetdecision = false
+    WHERE l.foreignassetdecisionbyuid = dbo.CurrentDBUserID() AND l.islastforeignassetdecision;
+$$;
+
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_RepatAssetDecision(AssetModelID integer DEFAULT NULL, AssetTypeID integer DEFAULT NULL,
         OwnerClientID integer DEFAULT NULL, RepatAssetActionTextID integer DEFAULT NULL, RepatAssetDecisionID integer DEFAULT NULL,
         SalesOrderLineID integer DEFAULT NULL, ServiceContractID integer DEFAULT NULL, ClientInvoiceGroupID integer DEFAULT NULL,
@@ -20,6 +40,7 @@ BEGIN
         ownerclientid = coalesce($3, l.ownerclientid), servicecontractid = coalesce($7, l.servicecontractid),
         clientinvoicegroupid = $8, clientinvoicegrouptypeid = $9,
         compositerepatassetdecisionid = $5, compositerepatassetdecisiondate = current_date,
+        compositerepatassetdecisionbyuid = dbo.CurrentDBUserID(), iscompositelastrepatassetdecision = true,
         compositerepatassetdecisiontext = (SELECT d.repatassetdecisionname FROM dbo.repatassetdecision d WHERE d.repatassetdecisionid = $5)
     WHERE l.salesorderlineid = $6;
     IF NOT FOUND THEN
@@ -35,6 +56,7 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     UPDATE dbo.salesorderline l SET foreignassetdecisionid = $5, foreignassetactiontextid = $4,
         foreignassetdecisiondate = current_date, foreignassetdecisiondatetime = localtimestamp,
+        foreignassetdecisionbyuid = dbo.CurrentDBUserID(), islastforeignassetdecision = true,
         assetmodelid = coalesce($1, l.assetmodelid), assettypeid = coalesce($2, l.assettypeid),
         servicecontractid = coalesce($7, l.servicecontractid), suggestedownerclientid = coalesce($8, l.suggestedownerclientid)
     WHERE l.salesorderlineid = $6;
@@ -131,6 +153,18 @@ CREATE FUNCTION dbo.usp_ProcessSalesOrderTransferLine_Add(SalesOrderID integer D
 RETURNS void LANGUAGE sql AS $$
     SELECT dbo.SalesOrderTransferLine_AddLines($1, ARRAY[$2]);
 $$;
+
+-- A service contract transfer: each transfer line's asset takes the line's service contract.
+CREATE FUNCTION dbo.usp_ProcessSalesOrderTransferLine_ServiceContractID(SalesOrderID integer DEFAULT NULL,
+        INOUT SalesOrderTransferLineCount integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    UPDATE dbo.salesorderline l SET servicecontractid = t.servicecontractid,
+        servicecontractfullname = (SELECT s.servicecontractname FROM dbo.servicecontract s WHERE s.servicecontractid = t.servicecontractid)
+    FROM dbo.salesordertransferline t
+    WHERE t.salesorderid = $1 AND t.salesorderlineid = l.salesorderlineid AND t.servicecontractid IS NOT NULL;
+    GET DIAGNOSTICS SalesOrderTransferLineCount = ROW_COUNT;
+END $$;
 
 CREATE FUNCTION dbo.usp_ProcessSalesOrderTransferLine_Delete(SalesOrderID integer DEFAULT NULL)
 RETURNS void LANGUAGE sql AS $$
