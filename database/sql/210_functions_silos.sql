@@ -6197,22 +6197,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_checkedinweblist_row" LANGUAGE sql STAB
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_ClearLastForeignAssetDecisionByUID
-CREATE FUNCTION dbo."usp_processsalesorderline_clearlastforeignassetdecisionbyuid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearLastForeignAssetDecisionByUID', NULL, NULL);
-END $$;
-
--- Silos/SalesOrderLine_ClearLastRepatAssetDecisionByUID
-CREATE FUNCTION dbo."usp_processsalesorderline_clearlastrepatassetdecisionbyuid"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_ClearLastRepatAssetDecisionByUID', NULL, NULL);
-END $$;
-
 -- Silos/SalesOrderLine_DeleteIncorrectCheckIn
 CREATE FUNCTION dbo."usp_processsalesorderline_deleteincorrectcheckin"("assetserialno" text DEFAULT NULL, "isdeleteasset" boolean DEFAULT NULL, "isdeleteprocessedassetserviceitem" boolean DEFAULT NULL, "salesorderno" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
