@@ -1419,14 +1419,6 @@ RETURNS SETOF dbo."usp_getassetserviceitem_codeandfailurelist_row" LANGUAGE sql 
     ORDER BY t."assetserviceitemid"
 $$;
 
--- Silos/AssetServiceItem_CodeAndFailureRefresh
-CREATE FUNCTION dbo."usp_processassetserviceitem_codeandfailurerefresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetServiceItem_CodeAndFailureRefresh', NULL, NULL);
-END $$;
-
 -- Silos/AssetServiceItem_List
 CREATE TYPE dbo."usp_getassetserviceitem_list_row" AS ("assetserviceitemid" integer, "trafficlightid" integer, "serviceitemtypeid" integer, "salesorderlineid" integer, "assetserviceitemstatusname" text, "serviceitemfullname" text, "compositefailurecode" text, "assetservicefilecount" integer, "canhaveassetservicefile" boolean, "processedtext" text, "resultstext" text);
 CREATE FUNCTION dbo."usp_getassetserviceitem_list"("serviceitemtypeid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)

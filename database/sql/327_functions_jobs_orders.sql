@@ -185,3 +185,21 @@ BEGIN
     PERFORM dbo.usp_ProcessClientInvoiceLine_ClientPriceRefresh(NULL);
     RAISE NOTICE '% invoice line(s)', (SELECT count(*) FROM dbo.ClientInvoiceLine);
 END $$;
+
+-- Silos/AssetServiceItem_CodeAndFailureRefresh (job 547; the Codes and Failures list reads the rows): each service
+-- step takes its line's serial number, order, model, type, client and stock state, its failure category's code,
+-- and whether it is the line's last processed step.
+CREATE FUNCTION dbo.usp_ProcessAssetServiceItem_CodeAndFailureRefresh()
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE n integer;
+BEGIN
+    UPDATE dbo.AssetServiceItem i SET AssetSerialNo = l.AssetSerialNo, SalesOrderNo = l.SalesOrderNo, AssetModelID = l.AssetModelID,
+           AssetTypeID = l.AssetTypeID, ConsignmentClientID = l.ConsignmentClientID, IsInStock = coalesce(l.IsInStock, false),
+           CompositeFailureCode = (SELECT f.FailureCode FROM dbo.FailureCategory f WHERE f.FailureCategoryID = i.FailureCategoryID),
+           IsLast = i.AssetServiceItemID = (SELECT x.AssetServiceItemID FROM dbo.AssetServiceItem x WHERE x.SalesOrderLineID = i.SalesOrderLineID
+                                            AND x.ProcessedDateTime IS NOT NULL ORDER BY x.ProcessedDateTime DESC, x.AssetServiceItemID DESC LIMIT 1)
+    FROM dbo.SalesOrderLine l
+    WHERE l.SalesOrderLineID = i.SalesOrderLineID;
+    GET DIAGNOSTICS n = ROW_COUNT;
+    RAISE NOTICE '% service step(s) refreshed', n;
+END $$;

@@ -101,13 +101,26 @@ Namespace Global.SchedulerStandIn
                                                     task.Field(Of Integer?)(TaskFields.SCHEDULEID), scheduleDateTime, Nothing,
                                                     Not task.Field(Of Boolean)(TaskFields.ISIMMEDIATE), task.Field(Of String)(TaskFields.PARAMETERTEXT), Nothing)
                     Console.WriteLine($"Scheduler: job {jobID} {result.Result}{If(result.JobErrorMessage Is Nothing, "", ": " & result.JobErrorMessage)}")
+                    If Not result.EventLogID.HasValue Then RecordFailure(task, result.JobErrorMessage)
                 Catch ex As Exception
                     Console.Error.WriteLine($"Scheduler: job {jobID} failed: {ex}")
+                    RecordFailure(task, ex.Message)
                 End Try
                 count += 1
             Next
             Return count
         End Function
+
+        ''' <summary>
+        ''' A run that ended before JobManager logged it is logged here as aborted, so the task counts as done.
+        ''' </summary>
+        Private Sub RecordFailure(task As DataRow, message As String)
+            Dim saved = APSV.DataLayer.EventLog.Save(Nothing, CType(task.Field(Of Integer?)(TaskFields.JOBDEFID).GetValueOrDefault, DBScheduleJobDef).ToString,
+                                                     task.Field(Of Integer?)(TaskFields.JOBID), task.Field(Of Date?)(TaskFields.SCHEDULEDATETIME),
+                                                     task.Field(Of Integer?)(TaskFields.SCHEDULEID), task.Field(Of Integer?)(TaskFields.SCHEDULERID),
+                                                     Environment.UserName, EventType.Schedule)
+            If saved.Success Then APSV.DataLayer.EventLog_Complete.Execute(saved.ReturnValue, EventStatus.AbortedWithCriticalError, True, message)
+        End Sub
 
     End Module
 
