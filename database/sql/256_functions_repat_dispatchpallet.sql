@@ -154,18 +154,6 @@ RETURNS void LANGUAGE sql AS $$
     SELECT dbo.SalesOrderTransferLine_AddLines($1, ARRAY[$2]);
 $$;
 
--- A service contract transfer: each transfer line's asset takes the line's service contract.
-CREATE FUNCTION dbo.usp_ProcessSalesOrderTransferLine_ServiceContractID(SalesOrderID integer DEFAULT NULL,
-        INOUT SalesOrderTransferLineCount integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-BEGIN
-    UPDATE dbo.salesorderline l SET servicecontractid = t.servicecontractid,
-        servicecontractfullname = (SELECT s.servicecontractname FROM dbo.servicecontract s WHERE s.servicecontractid = t.servicecontractid)
-    FROM dbo.salesordertransferline t
-    WHERE t.salesorderid = $1 AND t.salesorderlineid = l.salesorderlineid AND t.servicecontractid IS NOT NULL;
-    GET DIAGNOSTICS SalesOrderTransferLineCount = ROW_COUNT;
-END $$;
-
 CREATE FUNCTION dbo.usp_ProcessSalesOrderTransferLine_Delete(SalesOrderID integer DEFAULT NULL)
 RETURNS void LANGUAGE sql AS $$
     DELETE FROM dbo.salesordertransferline t WHERE t.salesorderid = $1;
