@@ -13062,14 +13062,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stocklayersimplelist_row" LANGUAGE sql S
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_StockLocation
-CREATE FUNCTION dbo."usp_savestocklocation_stocklocation"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."stocklocation" DEFAULT VALUES;
-END $$;
-
 -- Silos/StockLocation_StockLocationList
 CREATE TYPE dbo."usp_getstocklocation_stocklocationlist_row" AS ("isactive" boolean, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "isnotunknown" boolean, "dayssincelaststocktake" text, "laststocktakedate" date, "isexcludefromstorageinvoicing" boolean);
 CREATE FUNCTION dbo."usp_getstocklocation_stocklocationlist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "isnotunknown" boolean DEFAULT NULL, "laststocktakedatefrom" date DEFAULT NULL, "laststocktakedateto" date DEFAULT NULL)

@@ -28,14 +28,16 @@ Namespace Controls.Grids
         Public Event ChildRowDoubleClick(ByVal sender As Object, ByVal row As GridRow)
 
         Public Sub New(name As String, columnsType As Type, Optional keyColumnName As String = Nothing, Optional designPermissionType As PermissionType? = Nothing,
-                       Optional isInsertable As Boolean = False, Optional isDeletable As Boolean = False, Optional isSortable As Boolean = True,
+                       Optional p5 As Boolean = False, Optional isDeletable As Boolean = False, Optional isSortable As Boolean = True,
                        Optional isMultiSelect As Boolean = False, Optional isEditable As Boolean = False, Optional isFilterable As Boolean = False,
-                       Optional securityGroup As String = Nothing, Optional isGrouping As Boolean = False,
+                       Optional securityGroup As String = Nothing, Optional isInsertable As Boolean = False,
                        Optional p13 As Object = Nothing, Optional p14 As Object = Nothing, Optional p15 As Object = Nothing,
                        Optional p16 As Boolean = False, Optional p17 As Boolean = False)
             Me.Name = name
             _columnsType = columnsType
             Me.KeyColumnName = keyColumnName
+            ' The flag after the security group: the maintenance lists (Titles, Hauliers, VAT rates ...)
+            ' take new rows in the grid's last row.
             Me.IsInsertable = isInsertable
             Controls.Add(TelerikGrid)
             Dock = DockStyle.Fill
