@@ -8826,14 +8826,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagemixedassetlist_row" LANGUAGE sq
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_StockLocation
-CREATE FUNCTION dbo."usp_savestocklocation_stocklocation"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."stocklocation" DEFAULT VALUES;
-END $$;
-
 -- Silos/StockLocation_SuggestedDispatchPallet
 CREATE TYPE dbo."usp_getstocklocation_suggesteddispatchpallet_row" AS ("assetid" integer, "dispatchorderid" integer, "dispatchpalletstocklocationid" integer, "dispatchpalletstocklocationname" text, "layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_suggesteddispatchpallet"("assetid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
