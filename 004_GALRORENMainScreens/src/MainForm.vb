@@ -177,7 +177,7 @@ Public Class MainForm
             Return False
         End If
 
-        WFSV.CurrentUser = New DBUser With {
+        WFSV.CurrentUser = New Security.DBUser With {
             .UserID = dbUserID,
             .UserName = userName,
             .DisplayName = userRow.Field(Of String)(Common.DAL.Silos.DBUser.Fields.DISPLAYNAME),

@@ -482,7 +482,7 @@ Namespace DBUser.List
                 End If
 
                 succeeded = True
-                result = DBUser_VerifyRequest.Execute(row.Value(Fields.Grid_Columns.DBUserID))
+                result = DataLayer.DBUser_VerifyRequest.Execute(row.Value(Fields.Grid_Columns.DBUserID))
                 If Not result.Success Then
                     succeeded = False
                     ' Validation failures are not logged, but the user still sees the error
@@ -517,7 +517,7 @@ Namespace DBUser.List
                 If MessageBoxHelper.ShowYesNo(String.Format("Are you sure you want to reset the password for User '{0}'?", row.Value(Fields.Grid_Columns.DisplayName))) = DialogResult.Yes Then
 
                     Dim result As GALROREN.Common.DAL.Framework.ProcResult
-                    result = DBUser_AdminPasswordResetRequest.Execute(row.Value(Fields.Grid_Columns.DBUserID), False)
+                    result = DataLayer.DBUser_AdminPasswordResetRequest.Execute(row.Value(Fields.Grid_Columns.DBUserID), False)
                     If Not result.Success Then
                         Return New GALROREN.Common.Structures.CustomMethodError(result)
                     End If
