@@ -1,0 +1,194 @@
+' The Security, Tools and log screens (004) driven as a user drives them: the program's window logs in
+' (as StartTests does), a menu item opens its screen or dialog, the screen's own fields take values and
+' its own buttons save them; the rows are then read back through the data layer. The window runs its
+' own message loop on a thread of its own (under Xvfb); one window serves every test of the class.
+Imports System.Threading
+Imports System.Windows.Forms
+Imports GALROREN.Common.Helpers
+Imports GALROREN.Main
+Imports RalnoRo.WinForms.Base
+Imports RalnoRo.WinForms.Settings
+Imports Telerik.WinControls.UI
+Imports Xunit
+
+''' <summary>The program's window, logged in once for the tests of SecurityScreensTests.</summary>
+Public Class LoggedInWindow
+  Implements IDisposable
+
+  Public Form As GALROREN.Main.Screens.MainForm
+  Private _ui As Thread
+
+  Public Sub LogIn(db As DatabaseFixture)
+    If Form IsNot Nothing Then Exit Sub
+    Environment.SetEnvironmentVariable("GALROREN_DBSERVER", $"127.0.0.1,{db.Port}")
+    Environment.SetEnvironmentVariable("GALROREN_SECURITYWEBSERVICEURL", db.SecurityWebServiceURL)
+    Models.AppInstance.ApplyLocalSettings(MAINFORMSV.AppInstances)
+    Dim loaded As New ManualResetEventSlim()
+    _ui = New Thread(Sub()
+                       Form = New GALROREN.Main.Screens.MainForm()
+                       Form.Show()
+                       loaded.Set()
+                       Application.Run(Form)
+                     End Sub) With {.IsBackground = True}
+    _ui.SetApartmentState(ApartmentState.STA)
+    _ui.Start()
+    Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
+    Ui.WaitUntil(Function()
+                   dialog = App.MainForm?.CurrentDialog
+                   Return dialog IsNot Nothing AndAlso dialog.IsHandleCreated
+                 End Function, "the login dialog")
+    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.Login_Instance.Editor.Fields)
+    Ui.WaitUntil(Function() Ui.OnUI(Of Boolean)(dialog, Function() CType(fields.MainSaveButton.ButtonControl, Control).Enabled), "the log in button")
+    Ui.OnUI(dialog, Function()
+                      fields.UserNameTextBox.Value = DatabaseFixture.User
+                      fields.PasswordTextBox.Value = DatabaseFixture.Password
+                      Return True
+                    End Function)
+    dialog.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() loaded.IsSet AndAlso WFSV.IsUserLoggedIn, "the main window")
+  End Sub
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    If Form Is Nothing Then Exit Sub
+    WFSV.CurrentUser = Nothing
+    If Form.IsHandleCreated Then Form.BeginInvoke(New Action(AddressOf Form.Close))
+    _ui.Join(TimeSpan.FromSeconds(10))
+  End Sub
+End Class
+
+''' <summary>Waits and calls on the window's thread.</summary>
+Public Module Ui
+  Public Function OnUI(Of T)(control As Control, f As Func(Of T)) As T
+    Return CType(control.Invoke(f), T)
+  End Function
+
+  Public Sub WaitUntil(condition As Func(Of Boolean), what As String)
+    Dim deadline = DateTime.UtcNow.AddSeconds(120)
+    While Not condition()
+      If DateTime.UtcNow > deadline Then Assert.Fail($"timed out waiting for {what}")
+      Thread.Sleep(100)
+    End While
+  End Sub
+End Module
+
+<Collection("database")>
+Public Class SecurityScreensTests
+  Implements IClassFixture(Of LoggedInWindow)
+
+  Private ReadOnly _db As DatabaseFixture
+  Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+
+  Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    _db = db
+    window.LogIn(db)
+    _form = window.Form
+  End Sub
+
+  <Fact>
+  Public Sub UsersEditorRefusesAUserWithoutARoleThenAddsOneWithItsLogin()
+    Dim name = "user" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.DBUser.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.DBUser.Editor.Configuration), New GALROREN.Main.Screens.DBUser.Editor.SpawnParameters))
+    Dim roleID = APSV.DataLayer.DBUserRole.Get().Data.AsEnumerable().First(Function(r) r.Field(Of String)("USERROLENAME") = "Operative").Field(Of Integer)("USERROLEID")
+    Dim dialog = App.MainForm.CurrentDialog
+    OnUI(dialog, Function()
+                   fields.UserNameTextBox.Value = name
+                   fields.DisplayNameTextBox.Value = "Test " & name
+                   fields.UserInitialsTextBox.Value = "TU"
+                   fields.EmailAddressTextBox.Value = name & "@localhost"
+                   Return True
+                 End Function)
+    ' No role: the screen holds Save back, so the button gives its own message and nothing is saved.
+    Press(dialog, fields.MainSaveButton)
+    Assert.DoesNotContain(name, UserNames())
+
+    OnUI(dialog, Function()
+                   fields.UserRoleIDComboBox.SelectedValue = roleID
+                   Return True
+                 End Function)
+    Press(dialog, fields.MainSaveButton)
+    WaitUntil(Function() UserNames().Contains(name), "the new user")
+    Dim user = APSV.DataLayer.DBUser_ByUserName.Get($"GALROREN_{name}")
+    Assert.True(user.Success AndAlso user.IsSingleRow, user.ExtendedErrorMessage)
+  End Sub
+
+  <Fact>
+  Public Sub RemoteServerEditorSavesAnEditedServerThatTheListShows()
+    Dim display = "Mail " & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.RemoteServer.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.RemoteServer.Editor.Configuration), New GALROREN.Main.Screens.RemoteServer.Editor.SpawnParameters With {.RemoteServerID = 1}))
+    Dim dialog = App.MainForm.CurrentDialog
+    Assert.Equal("MainEmail", OnUI(dialog, Function() CStr(fields.AdminNameTextBox.Value)))
+    OnUI(dialog, Function()
+                   fields.DisplayNameTextBox.Value = display
+                   Return True
+                 End Function)
+    Press(dialog, fields.MainSaveButton)
+    WaitUntil(Function() App.MainForm.CurrentDialog Is Nothing, "the editor to close")
+
+    Dim grid = OpenScreen(Of GALROREN.Main.Screens.RemoteServer.List.Fields)("RemoteServer_List").Grid
+    Assert.Contains(display, OnUI(_form, Function() grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.RemoteServer.Fields.DISPLAYNAME)).ToList()))
+  End Sub
+
+  Private Function UserNames() As List(Of String)
+    Dim dal = _db.NewDataLayer()
+    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password))
+    Return dal.DBUser.Get(Nothing).Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.DBUser.Fields.USERNAME)).ToList()
+  End Function
+
+  ''' <summary>Opens a dialog as its menu or list does (modal, so not waited on) and gives its fields.</summary>
+  Private Function OpenDialog(Of TFields)(open As Action) As TFields
+    _form.BeginInvoke(open)
+    Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
+    WaitUntil(Function()
+                dialog = App.MainForm.CurrentDialog
+                Return dialog IsNot Nothing AndAlso TypeOf dialog.Configuration.Fields Is TFields AndAlso dialog.IsHandleCreated AndAlso OnUI(Of Boolean)(dialog, Function() dialog.Visible)
+              End Function, GetType(TFields).FullName)
+    Return CType(CObj(dialog.Configuration.Fields), TFields)
+  End Function
+
+  ''' <summary>Clicks a menu item and waits for its screen in the dock.</summary>
+  Private Function OpenScreen(Of TFields)(menuItem As String) As TFields
+    OnUI(_form, Function()
+                  Dim item = Descendants(_form.TopMenu).OfType(Of RadMenu)().SelectMany(Function(m) AllItems(m.Items)).First(Function(i) i.Name = menuItem)
+                  item.PerformClick()
+                  Return True
+                End Function)
+    Dim fields As Object = Nothing
+    WaitUntil(Function() OnUI(_form, Function()
+                                       Dim window = TryCast(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)
+                                       fields = window?.Configuration.Fields
+                                       Return TypeOf fields Is TFields
+                                     End Function), menuItem)
+    Return CType(fields, TFields)
+  End Function
+
+  ''' <summary>Presses a button as a click does; a message box it opens is closed once seen.</summary>
+  Private Sub Press(dialog As Control, button As RalnoRo.WinForms.Controls.Buttons.Button)
+    dialog.BeginInvoke(New Action(Sub() button.ButtonControl.PerformClick()))
+    Thread.Sleep(1500)
+    OnUI(_form, Function()
+                   For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                     box.Close()
+                   Next
+                   Return True
+                 End Function)
+  End Sub
+
+  Private Shared Iterator Function AllItems(items As IEnumerable) As IEnumerable(Of RadMenuItem)
+    For Each item In items.OfType(Of RadMenuItem)()
+      Yield item
+      For Each child In AllItems(item.Items)
+        Yield child
+      Next
+    Next
+  End Function
+
+  Private Shared Iterator Function Descendants(control As Control) As IEnumerable(Of Control)
+    For Each child As Control In control.Controls
+      Yield child
+      For Each grandChild In Descendants(child)
+        Yield grandChild
+      Next
+    Next
+  End Function
+
+End Class
