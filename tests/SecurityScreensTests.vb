@@ -128,6 +128,83 @@ Public Class SecurityScreensTests
     Assert.Contains(display, OnUI(_form, Function() grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.RemoteServer.Fields.DISPLAYNAME)).ToList()))
   End Sub
 
+  <Fact>
+  Public Sub ReturnReasonsListSavesAReasonTypedIntoItsGrid()
+    Dim screen = OpenScreen(Of GALROREN.Main.Screens.ReturnReason.List.Fields)("ReturnReason_List")
+    ' The list shows its rows once the filter is applied.
+    Press(_form, screen.FilterPanelFilterButton)
+    Dim grid = screen.Grid
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() grid.Data IsNot Nothing AndAlso grid.Visible), "the return reasons")
+    Dim typed = "Reason " & Guid.NewGuid().ToString("N").Substring(0, 8)
+    OnUI(_form, Function()
+                  Dim view = Descendants(grid).OfType(Of DataGridView)().First()
+                  view.Focus()
+                  view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)
+                  view.BeginEdit(True)
+                  view.EditingControl.Text = typed
+                  view.NotifyCurrentCellDirty(True)
+                  view.EditingControl.PreProcessMessage(Message.Create(view.EditingControl.Handle, &H100, New IntPtr(Keys.Tab), IntPtr.Zero))
+                  Return True
+                End Function)
+    Press(_form, screen.GridSaveButton)
+    WaitUntil(Function() APSV.DataLayer.ReturnReason.Get().Data.AsEnumerable().Any(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME) = typed), "the saved reason")
+  End Sub
+
+  <Fact>
+  Public Sub RolePermissionEditorSavesThePermissionTypeTheListShows()
+    Dim grid = OpenScreen(Of GALROREN.Main.Screens.DBUserRoleSecurity.List.Fields)("DBUserRoleSecurity_List").Grid
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() grid.Data IsNot Nothing), "the role permissions")
+    Dim row = OnUI(_form, Function() grid.Data.AsEnumerable().First(Function(r) r.Field(Of String)("USERROLENAME") = "System"))
+    Dim id = row.Field(Of Integer)("USERROLESECURITYID")
+    Dim newType = If(row.Field(Of Integer)("PERMISSIONTYPEID") = 2, 3, 2)
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.DBUserRoleSecurity.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.DBUserRoleSecurity.Editor.Configuration), New GALROREN.Main.Screens.DBUserRoleSecurity.Editor.SpawnParameters With {.UserRoleSecurityID = id}))
+    Dim dialog = App.MainForm.CurrentDialog
+    Assert.Equal("System", OnUI(dialog, Function() CStr(fields.UserRoleNameTextBox.Value)))
+    OnUI(dialog, Function()
+                   fields.PermissionTypeIDComboBox.SelectedValue = newType
+                   Return True
+                 End Function)
+    Try
+      Press(dialog, fields.MainSaveButton)
+      WaitUntil(Function() APSV.DataLayer.DBUserRoleSecurity.Get(id).Data.Rows(0).Field(Of Integer)("PERMISSIONTYPEID") = newType, "the saved permission")
+    Finally
+      ' The role's permission goes back, for the tests that follow.
+      APSV.DataLayer.DBUserRoleSecurity.Save(row.Field(Of Integer)("PERMISSIONTYPEID"), id)
+    End Try
+  End Sub
+
+  <Fact>
+  Public Sub ErrorLogShowsAnErrorTheProgramLoggedAndOpensItThenTheEventLogOpens()
+    Dim eventName = "SecurityScreensTests " & Guid.NewGuid().ToString("N").Substring(0, 8)
+    GeneralHelpers.LogError(eventName, 4, "logged by the test")
+    Dim grid = OpenScreen(Of GALROREN.Main.Screens.ErrorLog.List.Fields)("ErrorLog_List").Grid
+    ' Today's errors show at once.
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() grid.Data IsNot Nothing AndAlso grid.Data.AsEnumerable().Any(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ErrorLog.Fields.EVENTNAME) = eventName)), "the logged error")
+    Dim id = OnUI(_form, Function() grid.Data.AsEnumerable().First(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ErrorLog.Fields.EVENTNAME) = eventName).Field(Of Integer)(GALROREN.Common.DAL.Silos.ErrorLog.Fields.ERRORLOGID))
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.ErrorLog.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.ErrorLog.Editor.Configuration), New GALROREN.Main.Screens.ErrorLog.Editor.SpawnParameters With {.ErrorLogID = id}))
+    Dim dialog = App.MainForm.CurrentDialog
+    Assert.Contains("logged by the test", OnUI(dialog, Function() CStr(fields.ErrorTextTextBox.Value)))
+    Press(dialog, fields.MainCancelButton)
+    Dim events = OpenScreen(Of GALROREN.Main.Screens.EventLog.List.Fields)("EventLog_List").Grid
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() events.Data IsNot Nothing), "the event log")
+  End Sub
+
+  <Fact>
+  Public Sub ClientReportTextSavesTheReportAddressAndAboutNamesTheDatabase()
+    Dim text = "Unit 1, Test Street " & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim screen = OpenScreen(Of GALROREN.Main.Screens.Config_ReportText.Details.Fields)("Config_ReportText_Details")
+    OnUI(_form, Function()
+                  screen.ReportAddressTextTextBox.Value = text
+                  Return True
+                End Function)
+    Press(_form, screen.MainSaveButton)
+    WaitUntil(Function() APSV.DataLayer.Config.Get(Nothing).Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPORTADDRESSTEXT) = text, "the saved address text")
+
+    Dim about = OpenDialog(Of GALROREN.Main.Screens.About.Editor.Fields)(Sub() OpenMenuItem("About_Editor"))
+    Assert.EndsWith(DatabaseFixture.Database, OnUI(App.MainForm.CurrentDialog, Function() CStr(about.DatabaseTextBox.Value)))
+    Press(App.MainForm.CurrentDialog, about.MainCancelButton)
+  End Sub
+
   Private Function UserNames() As List(Of String)
     Dim dal = _db.NewDataLayer()
     Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password))
@@ -148,8 +225,7 @@ Public Class SecurityScreensTests
   ''' <summary>Clicks a menu item and waits for its screen in the dock.</summary>
   Private Function OpenScreen(Of TFields)(menuItem As String) As TFields
     OnUI(_form, Function()
-                  Dim item = Descendants(_form.TopMenu).OfType(Of RadMenu)().SelectMany(Function(m) AllItems(m.Items)).First(Function(i) i.Name = menuItem)
-                  item.PerformClick()
+                  OpenMenuItem(menuItem)
                   Return True
                 End Function)
     Dim fields As Object = Nothing
@@ -160,6 +236,10 @@ Public Class SecurityScreensTests
                                      End Function), menuItem)
     Return CType(fields, TFields)
   End Function
+
+  Private Sub OpenMenuItem(menuItem As String)
+    Descendants(_form.TopMenu).OfType(Of RadMenu)().SelectMany(Function(m) AllItems(m.Items)).First(Function(i) i.Name = menuItem).PerformClick()
+  End Sub
 
   ''' <summary>Presses a button as a click does; a message box it opens is closed once seen.</summary>
   Private Sub Press(dialog As Control, button As RalnoRo.WinForms.Controls.Buttons.Button)
