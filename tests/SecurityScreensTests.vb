@@ -205,6 +205,59 @@ Public Class SecurityScreensTests
     Press(App.MainForm.CurrentDialog, about.MainCancelButton)
   End Sub
 
+  <Fact>
+  Public Sub TwoFactorUsersLogInWithTheRightCodeOnlyAndResetAndChangedPasswordsLogIn()
+    Dim name = "tf" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim url = _db.SecurityWebServiceURL
+    Dim roleID = APSV.DataLayer.DBUserRole.Get().Data.AsEnumerable().First(Function(r) r.Field(Of String)("USERROLENAME") = "Operative").Field(Of Integer)("USERROLEID")
+    Dim saved = APSV.DataLayer.DBUser.Save(Nothing, "Two Factor", name & "@localhost", True, Nothing, "TF", name, roleID, True, Nothing, Nothing, False, False, Nothing, False, False)
+    Assert.True(saved.Success, saved.ExtendedErrorMessage)
+    Dim id As Integer = saved.ReturnValue
+    Dim userValue = Function(field As String) As String
+                      APSV.DataLayer.ExpireAllCache()
+                      Return APSV.DataLayer.DBUser.Get(id).Data.Rows(0).Field(Of String)(field)
+                    End Function
+    Dim password = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TEMPORARYPASSWORD)
+
+    Dim first = SecurityHelper.VerifyLogin(name, password, "test-device", url)
+    Assert.True(first.Success AndAlso first.IsTwoFactorAccessCodeRequired, first.ErrorMessage)
+
+    ' Emailed access code (type 1): a wrong code is refused, the issued one logs in.
+    Assert.False(SecurityHelper.TwoFactorAccessCodeRequest(id, url).IsCriticalError)
+    Dim code = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TWOFACTORACCESSCODE)
+    Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url, 1, If(code = "123456", "654321", "123456")).Success)
+    Dim byEmail = SecurityHelper.VerifyLogin(name, password, "test-device", url, 1, code)
+    Assert.True(byEmail.Success AndAlso Not byEmail.IsTwoFactorAccessCodeRequired, byEmail.ErrorMessage)
+
+    ' Authenticator app (type 2): the code of the set-up secret now logs in, one of another time does not.
+    Assert.False(SecurityHelper.TwoFactorAuthenticatorRequest(id, url).IsCriticalError)
+    Dim secret = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TWOFACTORSECRETKEY)
+    Dim timeStep = CLng(Math.Floor((Date.UtcNow - New Date(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)).TotalSeconds / 30))
+    Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url, 2, Totp(secret, timeStep - 100)).Success)
+    Assert.True(SecurityHelper.VerifyLogin(name, password, "test-device", url, 2, Totp(secret, timeStep)).Success)
+
+    ' Reset Password: a new temporary password logs in, the old one no longer does.
+    Assert.False(SecurityHelper.PasswordReset(name, url).IsCriticalError)
+    Dim reset = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TEMPORARYPASSWORD)
+    Assert.NotEqual(password, reset)
+    Assert.True(SecurityHelper.VerifyLogin(name, reset, "test-device", url).Success)
+    Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url).Success)
+
+    ' Tools > Change Password: the temporary password is replaced by the user's own.
+    Assert.False(SecurityHelper.ChangeUserPassword($"GALROREN_{name}", reset, "Own#Pass-2024").IsCriticalError)
+    Assert.True(SecurityHelper.VerifyLogin(name, "Own#Pass-2024", "test-device", url).Success)
+  End Sub
+
+  ''' <summary>The six digits an authenticator app shows for the secret at a 30-second step (RFC 6238).</summary>
+  Private Shared Function Totp(secret As String, timeStep As Long) As String
+    Dim counter = BitConverter.GetBytes(timeStep)
+    If BitConverter.IsLittleEndian Then Array.Reverse(counter)
+    Dim hash = New Security.Cryptography.HMACSHA1(Text.Encoding.UTF8.GetBytes(secret)).ComputeHash(counter)
+    Dim offset = hash(hash.Length - 1) And &HF
+    Dim binary = ((hash(offset) And &H7F) << 24) Or (CInt(hash(offset + 1)) << 16) Or (CInt(hash(offset + 2)) << 8) Or hash(offset + 3)
+    Return (binary Mod 1000000).ToString("000000")
+  End Function
+
   Private Function UserNames() As List(Of String)
     Dim dal = _db.NewDataLayer()
     Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password))
