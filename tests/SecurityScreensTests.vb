@@ -1,0 +1,327 @@
+' The Security, Tools and log screens (004) driven as a user drives them: the program's window logs in
+' (as StartTests does), a menu item opens its screen or dialog, the screen's own fields take values and
+' its own buttons save them; the rows are then read back through the data layer. The window runs its
+' own message loop on a thread of its own (under Xvfb); one window serves every test of the class.
+Imports System.Threading
+Imports System.Windows.Forms
+Imports GALROREN.Common.Helpers
+Imports GALROREN.Main
+Imports RalnoRo.WinForms.Base
+Imports RalnoRo.WinForms.Settings
+Imports Telerik.WinControls.UI
+Imports Xunit
+
+''' <summary>The program's window, logged in once for the tests of SecurityScreensTests.</summary>
+Public Class LoggedInWindow
+  Implements IDisposable
+
+  Public Form As GALROREN.Main.Screens.MainForm
+  Private _ui As Thread
+
+  Public Sub LogIn(db As DatabaseFixture)
+    If Form IsNot Nothing Then Exit Sub
+    Environment.SetEnvironmentVariable("GALROREN_DBSERVER", $"127.0.0.1,{db.Port}")
+    Environment.SetEnvironmentVariable("GALROREN_SECURITYWEBSERVICEURL", db.SecurityWebServiceURL)
+    Models.AppInstance.ApplyLocalSettings(MAINFORMSV.AppInstances)
+    Dim loaded As New ManualResetEventSlim()
+    _ui = New Thread(Sub()
+                       Form = New GALROREN.Main.Screens.MainForm()
+                       Form.Show()
+                       loaded.Set()
+                       Application.Run(Form)
+                     End Sub) With {.IsBackground = True}
+    _ui.SetApartmentState(ApartmentState.STA)
+    _ui.Start()
+    Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
+    Ui.WaitUntil(Function()
+                   dialog = App.MainForm?.CurrentDialog
+                   Return dialog IsNot Nothing AndAlso dialog.IsHandleCreated
+                 End Function, "the login dialog")
+    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.Login_Instance.Editor.Fields)
+    Ui.WaitUntil(Function() Ui.OnUI(Of Boolean)(dialog, Function() CType(fields.MainSaveButton.ButtonControl, Control).Enabled), "the log in button")
+    Ui.OnUI(dialog, Function()
+                      fields.UserNameTextBox.Value = DatabaseFixture.User
+                      fields.PasswordTextBox.Value = DatabaseFixture.Password
+                      Return True
+                    End Function)
+    dialog.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() loaded.IsSet AndAlso WFSV.IsUserLoggedIn, "the main window")
+  End Sub
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    If Form Is Nothing Then Exit Sub
+    WFSV.CurrentUser = Nothing
+    If Form.IsHandleCreated Then Form.BeginInvoke(New Action(AddressOf Form.Close))
+    _ui.Join(TimeSpan.FromSeconds(10))
+  End Sub
+End Class
+
+''' <summary>Waits and calls on the window's thread.</summary>
+Public Module Ui
+  Public Function OnUI(Of T)(control As Control, f As Func(Of T)) As T
+    Return CType(control.Invoke(f), T)
+  End Function
+
+  Public Sub WaitUntil(condition As Func(Of Boolean), what As String)
+    Dim deadline = DateTime.UtcNow.AddSeconds(120)
+    While Not condition()
+      If DateTime.UtcNow > deadline Then Assert.Fail($"timed out waiting for {what}")
+      Thread.Sleep(100)
+    End While
+  End Sub
+End Module
+
+<Collection("database")>
+Public Class SecurityScreensTests
+  Implements IClassFixture(Of LoggedInWindow)
+
+  Private ReadOnly _db As DatabaseFixture
+  Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+
+  Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    _db = db
+    window.LogIn(db)
+    _form = window.Form
+  End Sub
+
+  <Fact>
+  Public Sub UsersEditorRefusesAUserWithoutARoleThenAddsOneWithItsLogin()
+    Dim name = "user" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.DBUser.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.DBUser.Editor.Configuration), New GALROREN.Main.Screens.DBUser.Editor.SpawnParameters))
+    Dim roleID = APSV.DataLayer.DBUserRole.Get().Data.AsEnumerable().First(Function(r) r.Field(Of String)("USERROLENAME") = "Operative").Field(Of Integer)("USERROLEID")
+    Dim dialog = App.MainForm.CurrentDialog
+    OnUI(dialog, Function()
+                   fields.UserNameTextBox.Value = name
+                   fields.DisplayNameTextBox.Value = "Test " & name
+                   fields.UserInitialsTextBox.Value = "TU"
+                   fields.EmailAddressTextBox.Value = name & "@localhost"
+                   Return True
+                 End Function)
+    ' No role: the screen holds Save back, so the button gives its own message and nothing is saved.
+    Press(dialog, fields.MainSaveButton)
+    Assert.DoesNotContain(name, UserNames())
+
+    OnUI(dialog, Function()
+                   fields.UserRoleIDComboBox.SelectedValue = roleID
+                   Return True
+                 End Function)
+    Press(dialog, fields.MainSaveButton)
+    WaitUntil(Function() UserNames().Contains(name), "the new user")
+    Dim user = APSV.DataLayer.DBUser_ByUserName.Get($"GALROREN_{name}")
+    Assert.True(user.Success AndAlso user.IsSingleRow, user.ExtendedErrorMessage)
+  End Sub
+
+  <Fact>
+  Public Sub RemoteServerEditorSavesAnEditedServerThatTheListShows()
+    Dim display = "Mail " & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.RemoteServer.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.RemoteServer.Editor.Configuration), New GALROREN.Main.Screens.RemoteServer.Editor.SpawnParameters With {.RemoteServerID = 1}))
+    Dim dialog = App.MainForm.CurrentDialog
+    Assert.Equal("MainEmail", OnUI(dialog, Function() CStr(fields.AdminNameTextBox.Value)))
+    OnUI(dialog, Function()
+                   fields.DisplayNameTextBox.Value = display
+                   Return True
+                 End Function)
+    Press(dialog, fields.MainSaveButton)
+    WaitUntil(Function() App.MainForm.CurrentDialog Is Nothing, "the editor to close")
+
+    Dim grid = OpenScreen(Of GALROREN.Main.Screens.RemoteServer.List.Fields)("RemoteServer_List").Grid
+    Assert.Contains(display, OnUI(_form, Function() grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.RemoteServer.Fields.DISPLAYNAME)).ToList()))
+  End Sub
+
+  <Fact>
+  Public Sub ReturnReasonsListSavesAReasonTypedIntoItsGrid()
+    Dim screen = OpenScreen(Of GALROREN.Main.Screens.ReturnReason.List.Fields)("ReturnReason_List")
+    ' The list shows its rows once the filter is applied.
+    Press(_form, screen.FilterPanelFilterButton)
+    Dim grid = screen.Grid
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() grid.Data IsNot Nothing AndAlso grid.Visible), "the return reasons")
+    Dim typed = "Reason " & Guid.NewGuid().ToString("N").Substring(0, 8)
+    OnUI(_form, Function()
+                  Dim view = Descendants(grid).OfType(Of DataGridView)().First()
+                  view.Focus()
+                  view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)
+                  view.BeginEdit(True)
+                  view.EditingControl.Text = typed
+                  view.NotifyCurrentCellDirty(True)
+                  view.EditingControl.PreProcessMessage(Message.Create(view.EditingControl.Handle, &H100, New IntPtr(Keys.Tab), IntPtr.Zero))
+                  Return True
+                End Function)
+    Press(_form, screen.GridSaveButton)
+    WaitUntil(Function() APSV.DataLayer.ReturnReason.Get().Data.AsEnumerable().Any(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME) = typed), "the saved reason")
+  End Sub
+
+  <Fact>
+  Public Sub RolePermissionEditorSavesThePermissionTypeTheListShows()
+    Dim grid = OpenScreen(Of GALROREN.Main.Screens.DBUserRoleSecurity.List.Fields)("DBUserRoleSecurity_List").Grid
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() grid.Data IsNot Nothing), "the role permissions")
+    Dim row = OnUI(_form, Function() grid.Data.AsEnumerable().First(Function(r) r.Field(Of String)("USERROLENAME") = "System"))
+    Dim id = row.Field(Of Integer)("USERROLESECURITYID")
+    Dim newType = If(row.Field(Of Integer)("PERMISSIONTYPEID") = 2, 3, 2)
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.DBUserRoleSecurity.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.DBUserRoleSecurity.Editor.Configuration), New GALROREN.Main.Screens.DBUserRoleSecurity.Editor.SpawnParameters With {.UserRoleSecurityID = id}))
+    Dim dialog = App.MainForm.CurrentDialog
+    Assert.Equal("System", OnUI(dialog, Function() CStr(fields.UserRoleNameTextBox.Value)))
+    OnUI(dialog, Function()
+                   fields.PermissionTypeIDComboBox.SelectedValue = newType
+                   Return True
+                 End Function)
+    Try
+      Press(dialog, fields.MainSaveButton)
+      WaitUntil(Function() APSV.DataLayer.DBUserRoleSecurity.Get(id).Data.Rows(0).Field(Of Integer)("PERMISSIONTYPEID") = newType, "the saved permission")
+    Finally
+      ' The role's permission goes back, for the tests that follow.
+      APSV.DataLayer.DBUserRoleSecurity.Save(row.Field(Of Integer)("PERMISSIONTYPEID"), id)
+    End Try
+  End Sub
+
+  <Fact>
+  Public Sub ErrorLogShowsAnErrorTheProgramLoggedAndOpensItThenTheEventLogOpens()
+    Dim eventName = "SecurityScreensTests " & Guid.NewGuid().ToString("N").Substring(0, 8)
+    GeneralHelpers.LogError(eventName, 4, "logged by the test")
+    Dim grid = OpenScreen(Of GALROREN.Main.Screens.ErrorLog.List.Fields)("ErrorLog_List").Grid
+    ' Today's errors show at once.
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() grid.Data IsNot Nothing AndAlso grid.Data.AsEnumerable().Any(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ErrorLog.Fields.EVENTNAME) = eventName)), "the logged error")
+    Dim id = OnUI(_form, Function() grid.Data.AsEnumerable().First(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ErrorLog.Fields.EVENTNAME) = eventName).Field(Of Integer)(GALROREN.Common.DAL.Silos.ErrorLog.Fields.ERRORLOGID))
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.ErrorLog.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.ErrorLog.Editor.Configuration), New GALROREN.Main.Screens.ErrorLog.Editor.SpawnParameters With {.ErrorLogID = id}))
+    Dim dialog = App.MainForm.CurrentDialog
+    Assert.Contains("logged by the test", OnUI(dialog, Function() CStr(fields.ErrorTextTextBox.Value)))
+    Press(dialog, fields.MainCancelButton)
+    Dim events = OpenScreen(Of GALROREN.Main.Screens.EventLog.List.Fields)("EventLog_List").Grid
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() events.Data IsNot Nothing), "the event log")
+  End Sub
+
+  <Fact>
+  Public Sub ClientReportTextSavesTheReportAddressAndAboutNamesTheDatabase()
+    Dim text = "Unit 1, Test Street " & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim screen = OpenScreen(Of GALROREN.Main.Screens.Config_ReportText.Details.Fields)("Config_ReportText_Details")
+    OnUI(_form, Function()
+                  screen.ReportAddressTextTextBox.Value = text
+                  Return True
+                End Function)
+    Press(_form, screen.MainSaveButton)
+    WaitUntil(Function() APSV.DataLayer.Config.Get(Nothing).Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.Config.Fields.REPORTADDRESSTEXT) = text, "the saved address text")
+
+    Dim about = OpenDialog(Of GALROREN.Main.Screens.About.Editor.Fields)(Sub() OpenMenuItem("About_Editor"))
+    Assert.EndsWith(DatabaseFixture.Database, OnUI(App.MainForm.CurrentDialog, Function() CStr(about.DatabaseTextBox.Value)))
+    Press(App.MainForm.CurrentDialog, about.MainCancelButton)
+  End Sub
+
+  <Fact>
+  Public Sub TwoFactorUsersLogInWithTheRightCodeOnlyAndResetAndChangedPasswordsLogIn()
+    Dim name = "tf" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim url = _db.SecurityWebServiceURL
+    Dim roleID = APSV.DataLayer.DBUserRole.Get().Data.AsEnumerable().First(Function(r) r.Field(Of String)("USERROLENAME") = "Operative").Field(Of Integer)("USERROLEID")
+    Dim saved = APSV.DataLayer.DBUser.Save(Nothing, "Two Factor", name & "@localhost", True, Nothing, "TF", name, roleID, True, Nothing, Nothing, False, False, Nothing, False, False)
+    Assert.True(saved.Success, saved.ExtendedErrorMessage)
+    Dim id As Integer = saved.ReturnValue
+    Dim userValue = Function(field As String) As String
+                      APSV.DataLayer.ExpireAllCache()
+                      Return APSV.DataLayer.DBUser.Get(id).Data.Rows(0).Field(Of String)(field)
+                    End Function
+    Dim password = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TEMPORARYPASSWORD)
+
+    Dim first = SecurityHelper.VerifyLogin(name, password, "test-device", url)
+    Assert.True(first.Success AndAlso first.IsTwoFactorAccessCodeRequired, first.ErrorMessage)
+
+    ' Emailed access code (type 1): a wrong code is refused, the issued one logs in.
+    Assert.False(SecurityHelper.TwoFactorAccessCodeRequest(id, url).IsCriticalError)
+    Dim code = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TWOFACTORACCESSCODE)
+    Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url, 1, If(code = "123456", "654321", "123456")).Success)
+    Dim byEmail = SecurityHelper.VerifyLogin(name, password, "test-device", url, 1, code)
+    Assert.True(byEmail.Success AndAlso Not byEmail.IsTwoFactorAccessCodeRequired, byEmail.ErrorMessage)
+
+    ' Authenticator app (type 2): the code of the set-up secret now logs in, one of another time does not.
+    Assert.False(SecurityHelper.TwoFactorAuthenticatorRequest(id, url).IsCriticalError)
+    Dim secret = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TWOFACTORSECRETKEY)
+    Dim timeStep = CLng(Math.Floor((Date.UtcNow - New Date(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)).TotalSeconds / 30))
+    Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url, 2, Totp(secret, timeStep - 100)).Success)
+    Assert.True(SecurityHelper.VerifyLogin(name, password, "test-device", url, 2, Totp(secret, timeStep)).Success)
+
+    ' Reset Password: a new temporary password logs in, the old one no longer does.
+    Assert.False(SecurityHelper.PasswordReset(name, url).IsCriticalError)
+    Dim reset = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TEMPORARYPASSWORD)
+    Assert.NotEqual(password, reset)
+    Assert.True(SecurityHelper.VerifyLogin(name, reset, "test-device", url).Success)
+    Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url).Success)
+
+    ' Tools > Change Password: the temporary password is replaced by the user's own.
+    Assert.False(SecurityHelper.ChangeUserPassword($"GALROREN_{name}", reset, "Own#Pass-2024").IsCriticalError)
+    Assert.True(SecurityHelper.VerifyLogin(name, "Own#Pass-2024", "test-device", url).Success)
+  End Sub
+
+  ''' <summary>The six digits an authenticator app shows for the secret at a 30-second step (RFC 6238).</summary>
+  Private Shared Function Totp(secret As String, timeStep As Long) As String
+    Dim counter = BitConverter.GetBytes(timeStep)
+    If BitConverter.IsLittleEndian Then Array.Reverse(counter)
+    Dim hash = New Security.Cryptography.HMACSHA1(Text.Encoding.UTF8.GetBytes(secret)).ComputeHash(counter)
+    Dim offset = hash(hash.Length - 1) And &HF
+    Dim binary = ((hash(offset) And &H7F) << 24) Or (CInt(hash(offset + 1)) << 16) Or (CInt(hash(offset + 2)) << 8) Or hash(offset + 3)
+    Return (binary Mod 1000000).ToString("000000")
+  End Function
+
+  Private Function UserNames() As List(Of String)
+    Dim dal = _db.NewDataLayer()
+    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password))
+    Return dal.DBUser.Get(Nothing).Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.DBUser.Fields.USERNAME)).ToList()
+  End Function
+
+  ''' <summary>Opens a dialog as its menu or list does (modal, so not waited on) and gives its fields.</summary>
+  Private Function OpenDialog(Of TFields)(open As Action) As TFields
+    _form.BeginInvoke(open)
+    Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
+    WaitUntil(Function()
+                dialog = App.MainForm.CurrentDialog
+                Return dialog IsNot Nothing AndAlso TypeOf dialog.Configuration.Fields Is TFields AndAlso dialog.IsHandleCreated AndAlso OnUI(Of Boolean)(dialog, Function() dialog.Visible)
+              End Function, GetType(TFields).FullName)
+    Return CType(CObj(dialog.Configuration.Fields), TFields)
+  End Function
+
+  ''' <summary>Clicks a menu item and waits for its screen in the dock.</summary>
+  Private Function OpenScreen(Of TFields)(menuItem As String) As TFields
+    OnUI(_form, Function()
+                  OpenMenuItem(menuItem)
+                  Return True
+                End Function)
+    Dim fields As Object = Nothing
+    WaitUntil(Function() OnUI(_form, Function()
+                                       Dim window = TryCast(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)
+                                       fields = window?.Configuration.Fields
+                                       Return TypeOf fields Is TFields
+                                     End Function), menuItem)
+    Return CType(fields, TFields)
+  End Function
+
+  Private Sub OpenMenuItem(menuItem As String)
+    Descendants(_form.TopMenu).OfType(Of RadMenu)().SelectMany(Function(m) AllItems(m.Items)).First(Function(i) i.Name = menuItem).PerformClick()
+  End Sub
+
+  ''' <summary>Presses a button as a click does; a message box it opens is closed once seen.</summary>
+  Private Sub Press(dialog As Control, button As RalnoRo.WinForms.Controls.Buttons.Button)
+    dialog.BeginInvoke(New Action(Sub() button.ButtonControl.PerformClick()))
+    Thread.Sleep(1500)
+    OnUI(_form, Function()
+                   For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                     box.Close()
+                   Next
+                   Return True
+                 End Function)
+  End Sub
+
+  Private Shared Iterator Function AllItems(items As IEnumerable) As IEnumerable(Of RadMenuItem)
+    For Each item In items.OfType(Of RadMenuItem)()
+      Yield item
+      For Each child In AllItems(item.Items)
+        Yield child
+      Next
+    Next
+  End Function
+
+  Private Shared Iterator Function Descendants(control As Control) As IEnumerable(Of Control)
+    For Each child As Control In control.Controls
+      Yield child
+      For Each grandChild In Descendants(child)
+        Yield grandChild
+      Next
+    Next
+  End Function
+
+End Class
