@@ -870,6 +870,31 @@ Namespace Telerik.WinControls.UI
         End Property
     End Class
 
+    ''' <summary>A pop-up menu: its items are shown as a ContextMenuStrip at the place given; a click on an item raises its Click.</summary>
+    Public Class RadContextMenu
+        Inherits Component
+
+        Private ReadOnly _strip As New ContextMenuStrip
+
+        Public Sub New()
+            AddHandler Items.ItemInserted, Sub(item)
+                                               Dim menuItem = TryCast(item, RadMenuItemBase)
+                                               If menuItem IsNot Nothing Then _strip.Items.Add(menuItem.MenuItem)
+                                           End Sub
+        End Sub
+
+        Public ReadOnly Property Items As New RadItemCollection
+
+        Public Sub Show(control As Control, location As Point)
+            _strip.Show(control, location)
+        End Sub
+
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then _strip.Dispose()
+            MyBase.Dispose(disposing)
+        End Sub
+    End Class
+
     Public Enum AlertScreenPosition
         TopLeft
         TopCenter

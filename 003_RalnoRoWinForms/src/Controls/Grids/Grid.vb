@@ -16,6 +16,7 @@ Namespace Controls.Grids
         Friend ReadOnly TelerikGrid As New BaseGrid With {.Dock = DockStyle.Fill}
         Private ReadOnly _columnsType As Type
         Private _columns As New List(Of GridColumn)
+        Private _actionsMenu As RadContextMenu
 
         ' The screens' handlers take the row (and the column) the event is about.
         Public Event GridChanged(ByVal sender As Object, ByVal row As GridRow)
@@ -44,7 +45,7 @@ Namespace Controls.Grids
             If designPermissionType.HasValue Then ControlPermissionHelper.RuntimePermissionType = designPermissionType.Value
             If Not String.IsNullOrEmpty(securityGroup) Then ControlPermissionHelper.SecurityGroup = securityGroup
             AddHandler TelerikGrid.CellValueChanged, AddressOf TelerikGrid_CellValueChanged
-            AddHandler TelerikGrid.CommandCellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent ButtonClick(Me, e.ColumnName, New GridRow(Me, e.RowIndex))
+            AddHandler TelerikGrid.CommandCellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then CommandCellClick(e)
             AddHandler TelerikGrid.CellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowClick(Me, FindColumn(e.ColumnName), New GridRow(Me, e.RowIndex))
             AddHandler TelerikGrid.CellDoubleClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowDoubleClick(Me, New GridRow(Me, e.RowIndex))
             AddHandler TelerikGrid.GridControl.EditingControlShowing, Sub(s, e) RaiseEvent CellEditorInitialised(Me, FindColumn(TelerikGrid.GridControl.CurrentCell.OwningColumn.Name), New GridRow(Me, TelerikGrid.GridControl.CurrentCell.RowIndex))
@@ -124,7 +125,9 @@ Namespace Controls.Grids
             TelerikGrid.Columns.Clear()
             For Each column In _columns
                 Dim telerikColumn As GridViewDataColumn
-                Select Case column.ColumnType
+                ' A column that carries menu items is a drop-down button, whatever kind it names.
+                Dim kind = If(column.DropDownButtonMenuItems.Count > 0, ColumnType.DropDownButton, column.ColumnType)
+                Select Case kind
                     Case ColumnType.CheckBox, ColumnType.Boolean
                         telerikColumn = New GridViewCheckBoxColumn
                     Case ColumnType.Button, ColumnType.DropDownButton
@@ -136,7 +139,7 @@ Namespace Controls.Grids
                 End Select
                 telerikColumn.Name = column.ColumnName
                 telerikColumn.FieldName = column.ColumnName
-                telerikColumn.HeaderText = If(column.ColumnType = ColumnType.Button OrElse column.ColumnType = ColumnType.DropDownButton, "", column.Caption)
+                telerikColumn.HeaderText = If(kind = ColumnType.Button OrElse kind = ColumnType.DropDownButton, "", column.Caption)
                 telerikColumn.Width = If(column.Width, 100)
                 ' Columns without a caption (keys, flags) are not shown. Text columns (Text stands for
                 ' several kinds) take edits where their permission is full access.
@@ -257,6 +260,38 @@ Namespace Controls.Grids
                 SetComboData(column.Name, data)
             Next
         End Sub
+
+        ''' <summary>
+        ''' A button cell raises ButtonClick with its column's name. A drop-down button cell opens its
+        ''' menu instead: the items the user may see, each enabled by the row's flag column (or hidden
+        ''' where it hides when disabled), each raising ButtonClick with its action name.
+        ''' </summary>
+        Private Sub CommandCellClick(e As GridViewCellEventArgs)
+            Dim column = FindColumn(e.ColumnName)
+            Dim row As New GridRow(Me, e.RowIndex)
+            If Not IsFlagSet(column?.EnableColumn, row) Then Exit Sub
+            If column Is Nothing OrElse column.DropDownButtonMenuItems.Count = 0 Then
+                RaiseEvent ButtonClick(Me, e.ColumnName, row)
+                Exit Sub
+            End If
+            _actionsMenu?.Dispose()
+            _actionsMenu = New RadContextMenu
+            For Each item In column.DropDownButtonMenuItems
+                item.ApplyPermissionType()
+                Dim isEnabled = Not item.IsReadOnly AndAlso IsFlagSet(item.EnableColumn, row)
+                Dim menuItem As New RadMenuItem With {.Name = item.ActionName, .Text = item.Caption, .Enabled = isEnabled,
+                    .Visibility = If(item.IsHidden OrElse Not isEnabled AndAlso item.HideOnDisable, Telerik.WinControls.ElementVisibility.Collapsed, Telerik.WinControls.ElementVisibility.Visible)}
+                Dim actionName = item.ActionName
+                AddHandler menuItem.Click, Sub(s, a) RaiseEvent ButtonClick(Me, actionName, row)
+                _actionsMenu.Items.Add(menuItem)
+            Next
+            Dim cell = TelerikGrid.GridControl.GetCellDisplayRectangle(TelerikGrid.GridControl.Columns(e.ColumnName).Index, e.RowIndex, False)
+            _actionsMenu.Show(TelerikGrid.GridControl, New Point(cell.Left, cell.Bottom))
+        End Sub
+
+        Private Shared Function IsFlagSet(flagColumn As GridColumn, row As GridRow) As Boolean
+            Return flagColumn Is Nothing OrElse CBool(If(row.Value(flagColumn.ColumnName), False))
+        End Function
 
         Private Sub TelerikGrid_CellValueChanged(sender As Object, e As GridViewCellEventArgs)
             If Settings.WFSV.IsSuppressEvents Then Exit Sub

@@ -207,6 +207,8 @@ Namespace Controls.Grids
             Me.Caption = caption
             Me.ItemType = itemType
             Me.IsDataAction = isDataAction
+            Me.HideOnDisable = CBool(If(hideOnDisable, False))
+            Me.EnableColumn = TryCast(enableColumn, GridColumn)
             If designPermissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = designPermissionType.Value
             If Not String.IsNullOrEmpty(securityGroup) Then ControlPermissionHelper.SecurityGroup = securityGroup
             If Not String.IsNullOrEmpty(controlPermissionsSecurityGroup) Then ControlPermissionHelper.SecurityGroup = controlPermissionsSecurityGroup
@@ -215,6 +217,9 @@ Namespace Controls.Grids
         Public ReadOnly Property ActionName As String
         Public Property Caption As String
         Public ReadOnly Property ItemType As DropDownButtonMenuItemType
+        ''' <summary>The row's flag column that enables the item (none: always enabled); a disabled item is hidden where HideOnDisable.</summary>
+        Public ReadOnly Property EnableColumn As GridColumn
+        Public ReadOnly Property HideOnDisable As Boolean
     End Class
 
     ''' <summary>
@@ -265,6 +270,7 @@ Namespace Controls.Grids
             Me.ValueMember = valueMember
             Me.DisplayMember = displayMember
             If dropDownButtonMenuItems IsNot Nothing Then Me.DropDownButtonMenuItems.AddRange(dropDownButtonMenuItems)
+            Me.EnableColumn = enableColumn
             If minWidth IsNot Nothing Then Me.MinWidth = CInt(minWidth)
             If designPermissionType.HasValue Then ControlPermissionHelper.DesignPermissionType = designPermissionType.Value
             If security.HasValue Then ControlPermissionHelper.DesignPermissionType = security.Value
@@ -296,6 +302,8 @@ Namespace Controls.Grids
         Public Property ValueMember As String
         Public Property DisplayMember As String
         Public ReadOnly Property DropDownButtonMenuItems As New List(Of DropDownButtonMenuItem)
+        ''' <summary>The row's flag column that enables the button cell (none: always enabled).</summary>
+        Public ReadOnly Property EnableColumn As GridColumn
 
         ''' <summary>The screens name a column by its GridColumn where a column name is asked (row values, combo data).</summary>
         Public Shared Widening Operator CType(column As GridColumn) As String
