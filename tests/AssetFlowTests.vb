@@ -36,6 +36,18 @@ Public Class AssetFlowTests
   End Function
 
   <Fact>
+  Public Sub DeliveredOrderHasItsPalletsAndANewSerialOnItIsAnAdditionalAssetReadyForCheckIn()
+    Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(_dal.SalesOrder_Delivery.Execute(order.ReturnValue, 100, 7, 2).Success)
+    Assert.Equal(2, _dal.StockLocation_DeliveryPalletList.Get(order.ReturnValue, Nothing, Nothing, Nothing).Data.Rows.Count)
+
+    Dim match = _dal.SalesOrderLine_AssetMatchTypeID.Get("AF-NEW", Nothing, Nothing, Nothing, order.ReturnValue, Nothing, Nothing)
+    Assert.Equal(CInt(AssetMatchType.AdditionalAsset), match.Data.Rows.Cast(Of DataRow).Single().Field(Of Integer)(Silos.SalesOrderLine_AssetMatchTypeID.Fields.ASSETMATCHTYPEID))
+    Dim contract = _dal.SalesOrderLine_ServiceContractID.Get(Nothing, "AF-NEW", 1, Nothing, Nothing, Nothing, order.ReturnValue, 2, Nothing, Nothing)
+    Assert.True(contract.Data.Rows.Cast(Of DataRow).Single().Field(Of Boolean)(Silos.SalesOrderLine_ServiceContractID.Fields.ISSERVICECONTRACTLOOKUPCOMPLETE))
+  End Sub
+
+  <Fact>
   Public Sub CheckedInAssetStandsInItsLayerAndTheLayerCompletesOnlyWithAssets()
     Dim placed = CheckIn("AF-LAYER")
     Assert.Equal(1, Layer(placed.CageID, "1").Field(Of Integer)(Silos.StockLocation_StockLayerList.Fields.ASSETCOUNT))

@@ -5884,40 +5884,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_additionalasset_reportlist_row" LANGUAG
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_AssetMatchTypeID
-CREATE TYPE dbo."usp_getsalesorderline_assetmatchtypeid_row" AS ("assetid" integer, "assetid_manufacturerserialno" text, "assetid_moduleserialno" text, "assetmatchtypeid" integer, "assetmatchtypename" text, "assetserialno" text, "assettypeid" integer, "badgeclientid" integer, "compositeassetmodelid" integer, "compositeassettypeid" integer, "compositemanufacturerid" integer, "compositemanufactureyear" integer, "labelclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "compositeconsignmentclientid" integer, "compositesalesorderid" integer, "suggestedownerclientid" integer, "duplicatetext" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_assetmatchtypeid"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "duplicatetext" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_assetmatchtypeid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetid_manufacturerserialno",
-           t."assetid_moduleserialno",
-           t."assetmatchtypeid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetserialno",
-           t."assettypeid",
-           t."badgeclientid",
-           t."compositeassetmodelid",
-           t."compositeassettypeid",
-           t."compositemanufacturerid",
-           t."compositemanufactureyear",
-           t."labelclientid",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."trafficlightid",
-           t."compositeconsignmentclientid",
-           t."compositesalesorderid",
-           t."suggestedownerclientid",
-           t."duplicatetext"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."badgeclientid" = $3)
-      AND ($4 IS NULL OR t."labelclientid" = $4)
-      AND ($5 IS NULL OR t."salesorderid" = $5)
-      AND ($6 IS NULL OR upper(t."duplicatetext") = upper($6))
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_AssetSerialNo
 CREATE FUNCTION dbo."usp_processsalesorderline_assetserialno"("assetid" integer DEFAULT NULL, "newassetserialno" text DEFAULT NULL, INOUT "salesorderlineid" integer DEFAULT NULL, "isignoreisinstock" boolean DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -7393,51 +7359,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_SalesOrderLineInvoiceStatusID', NULL, '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
 END $$;
-
--- Silos/SalesOrderLine_ServiceContractID
-CREATE TYPE dbo."usp_getsalesorderline_servicecontractid_row" AS ("assetmodelid" integer, "assetserialno" text, "assettypeid" integer, "manufacturerid" integer, "salesorderlineid" integer, "servicecontractid" integer, "manufactureyear" integer, "isassetmodelreq" boolean, "isbadgeclientreq" boolean, "islabelclientreq" boolean, "ismanufacturerserialnoreq" boolean, "ismoduleserialnoreq" boolean, "ismanufacturerreq" boolean, "ismanufactureyearreq" boolean, "isservicecontractlookupcomplete" boolean, "isnoofcapsreq" boolean, "salesorderid" integer, "assetmatchtypeid" integer, "ischeckinphotoreq" boolean, "isautodestructionapprovedoncheckin" boolean, "istriagerefurbishment" boolean, "modelgroupname" text, "suggestedownerclientid" integer, "iscleanatcheckinreq" boolean, "isrepairatcheckinreq" boolean, "issimrecoveryatdestruction" boolean, "isrepatriation" boolean, "webuid" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_servicecontractid"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "assetmatchtypeid" integer DEFAULT NULL, "suggestedownerclientid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_servicecontractid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."assetserialno",
-           t."assettypeid",
-           t."manufacturerid",
-           t."salesorderlineid",
-           t."servicecontractid",
-           t."manufactureyear",
-           t."isassetmodelreq",
-           t."isbadgeclientreq",
-           t."islabelclientreq",
-           t."ismanufacturerserialnoreq",
-           t."ismoduleserialnoreq",
-           t."ismanufacturerreq",
-           t."ismanufactureyearreq",
-           t."isservicecontractlookupcomplete",
-           t."isnoofcapsreq",
-           t."salesorderid",
-           t."assetmatchtypeid",
-           t."ischeckinphotoreq",
-           t."isautodestructionapprovedoncheckin",
-           t."istriagerefurbishment",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           t."suggestedownerclientid",
-           t."iscleanatcheckinreq",
-           t."isrepairatcheckinreq",
-           t."issimrecoveryatdestruction",
-           t."isrepatriation",
-           t."webuid"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assettypeid" = $3)
-      AND ($4 IS NULL OR t."manufacturerid" = $4)
-      AND ($5 IS NULL OR t."salesorderlineid" = $5)
-      AND ($6 IS NULL OR t."manufactureyear" = $6)
-      AND ($7 IS NULL OR t."salesorderid" = $7)
-      AND ($9 IS NULL OR t."suggestedownerclientid" = $9)
-      AND ($10 IS NULL OR t."webuid" = $10)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ServiceContractTransferList
 CREATE TYPE dbo."usp_getsalesorderline_servicecontracttransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);

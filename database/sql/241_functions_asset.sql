@@ -321,3 +321,46 @@ CREATE FUNCTION dbo.usp_DeleteAssetServiceFile(assetservicefileid integer DEFAUL
 RETURNS void LANGUAGE sql AS $$
     DELETE FROM dbo.assetservicefile t WHERE t.assetservicefileid = $1;
 $$;
+
+-- Check-in's match of a serial number on the order: a line of the order not yet checked in is the Expected
+-- Asset (1), any other serial an Additional Asset (2), with the asset of that serial where there is one.
+CREATE TYPE dbo."usp_getsalesorderline_assetmatchtypeid_row" AS ("assetid" integer, "assetid_manufacturerserialno" text, "assetid_moduleserialno" text, "assetmatchtypeid" integer, "assetmatchtypename" text, "assetserialno" text, "assettypeid" integer, "badgeclientid" integer, "compositeassetmodelid" integer, "compositeassettypeid" integer, "compositemanufacturerid" integer, "compositemanufactureyear" integer, "labelclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "compositeconsignmentclientid" integer, "compositesalesorderid" integer, "suggestedownerclientid" integer, "duplicatetext" text);
+CREATE FUNCTION dbo.usp_GetSalesOrderLine_AssetMatchTypeID(assetserialno text DEFAULT NULL, assettypeid integer DEFAULT NULL,
+        badgeclientid integer DEFAULT NULL, labelclientid integer DEFAULT NULL, salesorderid integer DEFAULT NULL, duplicatetext text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_assetmatchtypeid_row" LANGUAGE sql STABLE AS $$
+    SELECT a.assetid, a.manufacturerserialno, a.moduleserialno, m.assetmatchtypeid, m.assetmatchtypename, btrim($1),
+           coalesce($2, a.assettypeid), coalesce($3, a.badgeclientid), a.assetmodelid, coalesce($2, a.assettypeid), a.manufacturerid,
+           a.manufactureyear, coalesce($4, a.labelclientid), $5, l.salesorderlineid, m.assetmatchtypeid, o.consignmentclientid, $5,
+           a.ownerclientid, $6
+    FROM dbo.salesorder o
+    LEFT JOIN dbo.salesorderline l ON l.salesorderid = o.salesorderid AND upper(l.assetserialno) = upper(btrim($1)) AND l.checkedindate IS NULL
+    LEFT JOIN dbo.asset a ON a.assetid = coalesce(l.assetid, (SELECT x.assetid FROM dbo.asset x WHERE upper(x.assetserialno) = upper(btrim($1))
+        ORDER BY x.assetid DESC LIMIT 1))
+    JOIN dbo.assetmatchtype m ON m.assetmatchtypeid = CASE WHEN l.salesorderlineid IS NULL THEN 2 ELSE 1 END
+    WHERE o.salesorderid = $5 AND nullif(btrim($1), '') IS NOT NULL
+    LIMIT 1
+$$;
+
+-- Check-in's service contract for the asset: its line's contract, else the active contract of the order's
+-- client (or the suggested owner's) for the asset type, a default one first; one row with what the contract
+-- requires at check-in (all false without one). The lookup is complete once the asset type is known.
+CREATE TYPE dbo."usp_getsalesorderline_servicecontractid_row" AS ("assetmodelid" integer, "assetserialno" text, "assettypeid" integer, "manufacturerid" integer, "salesorderlineid" integer, "servicecontractid" integer, "manufactureyear" integer, "isassetmodelreq" boolean, "isbadgeclientreq" boolean, "islabelclientreq" boolean, "ismanufacturerserialnoreq" boolean, "ismoduleserialnoreq" boolean, "ismanufacturerreq" boolean, "ismanufactureyearreq" boolean, "isservicecontractlookupcomplete" boolean, "isnoofcapsreq" boolean, "salesorderid" integer, "assetmatchtypeid" integer, "ischeckinphotoreq" boolean, "isautodestructionapprovedoncheckin" boolean, "istriagerefurbishment" boolean, "modelgroupname" text, "suggestedownerclientid" integer, "iscleanatcheckinreq" boolean, "isrepairatcheckinreq" boolean, "issimrecoveryatdestruction" boolean, "isrepatriation" boolean, "webuid" integer);
+CREATE FUNCTION dbo.usp_GetSalesOrderLine_ServiceContractID(assetmodelid integer DEFAULT NULL, assetserialno text DEFAULT NULL,
+        assettypeid integer DEFAULT NULL, manufacturerid integer DEFAULT NULL, salesorderlineid integer DEFAULT NULL,
+        manufactureyear integer DEFAULT NULL, salesorderid integer DEFAULT NULL, assetmatchtypeid integer DEFAULT NULL,
+        suggestedownerclientid integer DEFAULT NULL, webuid integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_servicecontractid_row" LANGUAGE sql STABLE AS $$
+    SELECT $1, $2, $3, $4, $5, c.servicecontractid, $6, coalesce(c.isassetmodelreq, false), coalesce(c.isbadgeclientreq, false),
+           coalesce(c.islabelclientreq, false), coalesce(c.ismanufacturerserialnoreq, false), coalesce(c.ismoduleserialnoreq, false),
+           coalesce(c.ismanufacturerreq, false), coalesce(c.ismanufactureyearreq, false), $3 IS NOT NULL, false, $7, $8,
+           coalesce(c.ischeckinphotoreq, false), coalesce(c.isautodestructionapprovedoncheckin, false), coalesce(c.istriagerefurbishment, false),
+           NULL::text, $9, false, false, coalesce(c.issimrecoveryatdestruction, false), coalesce(c.isrepatriation, false), $10
+    FROM (SELECT 1) one LEFT JOIN LATERAL (
+        SELECT s.* FROM dbo.servicecontract s
+        WHERE s.servicecontractid = (SELECT l.servicecontractid FROM dbo.salesorderline l WHERE l.salesorderlineid = $5)
+           OR (s.isactive AND (s.assettypeid IS NULL OR s.assettypeid = $3)
+               AND s.clientid IN ((SELECT o.consignmentclientid FROM dbo.salesorder o WHERE o.salesorderid = $7), $9))
+        ORDER BY s.servicecontractid = (SELECT l.servicecontractid FROM dbo.salesorderline l WHERE l.salesorderlineid = $5) DESC NULLS LAST,
+                 s.isdefault DESC, s.servicecontractid
+        LIMIT 1) c ON true
+$$;

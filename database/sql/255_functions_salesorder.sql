@@ -180,6 +180,11 @@ BEGIN
         deliverypalletcount = coalesce($4, o.deliverypalletcount)
     WHERE o.salesorderid = $1;
     PERFORM dbo.SalesOrder_SetStatus($1, 3);
+    -- the order's delivery pallets (D<id>), as many as it counts
+    INSERT INTO dbo.stocklocation (stocklocationtypeid, salesorderid, locationid, isactive, isnotactive, stocklocationstatusid, addeddatetime)
+    SELECT 2, o.salesorderid, o.locationid, true, false, 1, localtimestamp FROM dbo.salesorder o,
+        generate_series(1, o.deliverypalletcount - (SELECT count(*) FROM dbo.stocklocation s WHERE s.stocklocationtypeid = 2 AND s.salesorderid = $1))
+    WHERE o.salesorderid = $1;
 END $$;
 
 CREATE FUNCTION dbo.usp_ProcessSalesOrder_DisposalReportSent(SalesOrderID integer DEFAULT NULL)

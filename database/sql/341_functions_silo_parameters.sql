@@ -140,15 +140,8 @@ $$;
 CREATE TYPE dbo."usp_getrepatassetaction_invalidimport_row" AS ("assetserialno" text, "errormessage" text, "rowno" integer, "shorterrormessage" text, "repatassetactionid" integer, "repatassetactionimportid" integer);
 CREATE FUNCTION dbo."usp_getrepatassetaction_invalidimport"("repatassetactionid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getrepatassetaction_invalidimport_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage",
-           t."repatassetactionid",
-           t."repatassetactionimportid"
-    FROM dbo."repatassetaction" t
-    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
-    ORDER BY t."repatassetactionid"
+    SELECT i."AssetSerialNo", i."ErrorMessage", i."RowNo", i."ErrorMessage", i."RepatAssetActionID", i.repatassetactionimportid
+    FROM dbo.repatassetactionimport i WHERE i."RepatAssetActionID" = $1 AND NOT i."IsValid" ORDER BY i."RowNo"
 $$;
 
 -- Silos/SalesOrderLine_ByAssetID
