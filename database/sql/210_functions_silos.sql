@@ -1343,27 +1343,6 @@ RETURNS SETOF dbo."usp_getclient_dispatchtoclientbydispatchloadid_row" LANGUAGE 
     ORDER BY t."clientid"
 $$;
 
--- Silos/Client_List
-CREATE TYPE dbo."usp_getclient_list_row" AS ("clientid" integer, "clientname" text, "clienttypeid" integer, "isactive" boolean, "keycontactname" text, "isinstaller" boolean, "isowner" boolean, "clientref" text, "hasactiveconfirmedservicecontract" boolean, "ismanufacturer" boolean, "isother" boolean, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getclient_list"("clienttypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "isinstaller" boolean DEFAULT NULL, "isowner" boolean DEFAULT NULL, "hasactiveconfirmedservicecontract" boolean DEFAULT NULL, "ismanufacturer" boolean DEFAULT NULL, "isother" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclient_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientname",
-           t."clienttypeid",
-           t."isactive",
-           t."keycontactname",
-           t."isinstaller",
-           t."isowner",
-           t."clientref",
-           t."hasactiveconfirmedservicecontract",
-           t."ismanufacturer",
-           t."isother",
-           t."trafficlightid"
-    FROM dbo."client" t
-    WHERE (NOT coalesce($2, false) OR t."isactive")
-    ORDER BY t."clientid"
-$$;
-
 -- Silos/Client_MergeDuplicate
 CREATE FUNCTION dbo."usp_processclient_mergeduplicate"(INOUT "clientid" integer DEFAULT NULL, "newclientid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -5604,55 +5583,6 @@ RETURNS SETOF dbo."usp_getsalesorder_consignmentrecipientlist_row" LANGUAGE sql 
            t."salesorderid"
     FROM dbo."salesorder" t
     WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderid"
-$$;
-
--- Silos/SalesOrder_List
-CREATE TYPE dbo."usp_getsalesorder_list_row" AS ("canhavedelivery" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "deliverypalletcount" integer, "expectedpalletcount" integer, "filtersalesorderstatusid" integer, "ischargeable" boolean, "isnonconforming" boolean, "loadno" integer, "locationid" integer, "locationname" text, "orderdate" date, "originatorclientid" integer, "originatorclientname" text, "repatriatedfromclientname" text, "salesorderid" integer, "salesorderlinealloriginalassetcount" integer, "salesorderlinecheckedincount" integer, "salesorderloadid" integer, "salesorderno" integer, "salesorderstatusname" text, "salesordertypeid" integer, "salesordertypename" text, "scheduledcollectiondate" date, "shortordernotes" text, "trafficlightid" integer, "unloadedweight" numeric, "weighbridgeticketname" text);
-CREATE FUNCTION dbo."usp_getsalesorder_list"("deliveryfromdate" date DEFAULT NULL, "deliverytodate" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, "filtersalesorderstatusid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "dbsearchtext" text DEFAULT NULL, "ischargeable" boolean DEFAULT NULL, "salesordertypeid" integer DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."canhavedelivery",
-           t."clientinvoicegroupid",
-           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
-           t."clientinvoicegrouptypeid",
-           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
-           t."compositedeliverydate",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."deliverypalletcount",
-           t."expectedpalletcount",
-           t."filtersalesorderstatusid",
-           t."ischargeable",
-           t."isnonconforming",
-           t."loadno",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."orderdate",
-           t."originatorclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."repatriatedfromclientid"),
-           t."salesorderid",
-           t."salesorderlinealloriginalassetcount",
-           t."salesorderlinecheckedincount",
-           t."salesorderloadid",
-           t."salesorderno",
-           (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
-           t."salesordertypeid",
-           (SELECT x."salesordertypename" FROM dbo."salesordertype" x WHERE x."salesordertypeid" = t."salesordertypeid"),
-           t."scheduledcollectiondate",
-           t."shortordernotes",
-           t."trafficlightid",
-           t."unloadedweight",
-           t."weighbridgeticketname"
-    FROM dbo."salesorder" t
-    WHERE ($3 IS NULL OR t."consignmentclientid" = $3)
-      AND ($4 IS NULL OR t."originatorclientid" = $4)
-      AND ($6 IS NULL OR t."locationid" = $6)
-      AND (NOT coalesce($8, false) OR t."ischargeable")
-      AND ($9 IS NULL OR t."salesordertypeid" = $9)
-      AND ($10 IS NULL OR t."salesorderloadid" = $10)
-      AND ($11 IS NULL OR t."clientinvoicegroupid" = $11)
-      AND ($12 IS NULL OR t."clientinvoicegrouptypeid" = $12)
     ORDER BY t."salesorderid"
 $$;
 

@@ -274,6 +274,12 @@ BEGIN
     IF coalesce($3, false) THEN
         INSERT INTO dbo.clienttypeitem (clientid, clienttypeid, isselected, trafficlightid) VALUES ($1, $2, true, 1);
     END IF;
+    -- the client's flags (Owner 1, Manufacturer 2, Installer 4, Other 5) follow its types
+    UPDATE dbo.client c SET isowner = $2 = 1 AND coalesce($3, false) OR $2 <> 1 AND c.isowner,
+        ismanufacturer = $2 = 2 AND coalesce($3, false) OR $2 <> 2 AND c.ismanufacturer,
+        isinstaller = $2 = 4 AND coalesce($3, false) OR $2 <> 4 AND c.isinstaller,
+        isother = $2 = 5 AND coalesce($3, false) OR $2 <> 5 AND c.isother
+    WHERE c.clientid = $1;
 END $$;
 
 -- Every type, ticked where the client has it.

@@ -1,0 +1,74 @@
+-- The Consignment Order and Client lists (Silos/SalesOrder_List, screen SalesOrder.List; Silos/Client_List, screen
+-- Client.List), written by hand so that each filter the screens send applies; each is left out when NULL.
+-- 210_functions_silos.sql leaves these procedures to this file.
+
+-- FilterSalesOrderStatusID is a SalesOrderStatus, or -1 all not cancelled, -2 all not complete (cancelled, order
+-- complete or fully invoiced); the delivery dates are the actual delivery date, else the scheduled one; DBSearchText
+-- is a consignment number or a receipt (weighbridge ticket) reference.
+CREATE TYPE dbo."usp_getsalesorder_list_row" AS ("canhavedelivery" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "deliverypalletcount" integer, "expectedpalletcount" integer, "filtersalesorderstatusid" integer, "ischargeable" boolean, "isnonconforming" boolean, "loadno" integer, "locationid" integer, "locationname" text, "orderdate" date, "originatorclientid" integer, "originatorclientname" text, "repatriatedfromclientname" text, "salesorderid" integer, "salesorderlinealloriginalassetcount" integer, "salesorderlinecheckedincount" integer, "salesorderloadid" integer, "salesorderno" integer, "salesorderstatusname" text, "salesordertypeid" integer, "salesordertypename" text, "scheduledcollectiondate" date, "shortordernotes" text, "trafficlightid" integer, "unloadedweight" numeric, "weighbridgeticketname" text);
+CREATE FUNCTION dbo.usp_GetSalesOrder_List(DeliveryFromDate date DEFAULT NULL, DeliveryToDate date DEFAULT NULL,
+        ConsignmentClientID integer DEFAULT NULL, OriginatorClientID integer DEFAULT NULL,
+        FilterSalesOrderStatusID integer DEFAULT NULL, LocationID integer DEFAULT NULL, DBSearchText text DEFAULT NULL,
+        IsChargeable boolean DEFAULT NULL, SalesOrderTypeID integer DEFAULT NULL, SalesOrderLoadID integer DEFAULT NULL,
+        ClientInvoiceGroupID integer DEFAULT NULL, ClientInvoiceGroupTypeID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t.canhavedelivery, t.clientinvoicegroupid,
+           (SELECT x.clientinvoicegroupname FROM dbo.clientinvoicegroup x WHERE x.clientinvoicegroupid = t.clientinvoicegroupid),
+           t.clientinvoicegrouptypeid,
+           (SELECT x.clientinvoicegrouptypename FROM dbo.clientinvoicegrouptype x WHERE x.clientinvoicegrouptypeid = t.clientinvoicegrouptypeid),
+           coalesce(t.actualdeliverydatetime::date, t.scheduleddeliverydate), t.consignmentclientid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid),
+           t.deliverypalletcount, t.expectedpalletcount, t.salesorderstatusid, t.ischargeable, t.isnonconforming,
+           (SELECT l.loadno FROM dbo.salesorderload l WHERE l.salesorderloadid = t.salesorderloadid), t.locationid,
+           (SELECT x.locationname FROM dbo.location x WHERE x.locationid = t.locationid),
+           coalesce(t.orderdatetime::date, t.orderdate), t.originatorclientid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.originatorclientid),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.repatriatedfromclientid),
+           t.salesorderid,
+           (SELECT count(*)::int FROM dbo.salesorderline x WHERE x.salesorderid = t.salesorderid),
+           (SELECT count(*)::int FROM dbo.salesorderline x WHERE x.salesorderid = t.salesorderid AND x.assetid IS NOT NULL),
+           t.salesorderloadid, t.salesorderno,
+           (SELECT x.salesorderstatusname FROM dbo.salesorderstatus x WHERE x.salesorderstatusid = t.salesorderstatusid),
+           t.salesordertypeid,
+           (SELECT x.salesordertypename FROM dbo.salesordertype x WHERE x.salesordertypeid = t.salesordertypeid),
+           t.scheduledcollectiondate, left(t.ordernotes, 50), t.trafficlightid, t.unloadedweight, t.weighbridgeticketname
+    FROM dbo.salesorder t
+    WHERE ($1 IS NULL OR coalesce(t.actualdeliverydatetime::date, t.scheduleddeliverydate) >= $1)
+      AND ($2 IS NULL OR coalesce(t.actualdeliverydatetime::date, t.scheduleddeliverydate) <= $2)
+      AND ($3 IS NULL OR t.consignmentclientid = $3)
+      AND ($4 IS NULL OR t.originatorclientid = $4)
+      AND ($5 IS NULL OR CASE $5 WHEN -1 THEN t.salesorderstatusid IS DISTINCT FROM 7
+                                 WHEN -2 THEN t.salesorderstatusid IS NULL OR t.salesorderstatusid NOT IN (7, 9, 12)
+                                 ELSE t.salesorderstatusid = $5 END)
+      AND ($6 IS NULL OR t.locationid = $6)
+      AND ($7 IS NULL OR t.salesorderno::text = trim($7) OR t.weighbridgeticketname ILIKE '%' || trim($7) || '%')
+      AND (NOT coalesce($8, false) OR t.ischargeable)
+      AND ($9 IS NULL OR t.salesordertypeid = $9)
+      AND ($10 IS NULL OR t.salesorderloadid = $10)
+      AND ($11 IS NULL OR t.clientinvoicegroupid = $11)
+      AND ($12 IS NULL OR t.clientinvoicegrouptypeid = $12)
+    ORDER BY t.salesorderid
+$$;
+
+-- Each ticked flag keeps only the clients that have it; DBSearchText is part of the client's name or reference.
+CREATE TYPE dbo."usp_getclient_list_row" AS ("clientid" integer, "clientname" text, "clienttypeid" integer, "isactive" boolean, "keycontactname" text, "isinstaller" boolean, "isowner" boolean, "clientref" text, "hasactiveconfirmedservicecontract" boolean, "ismanufacturer" boolean, "isother" boolean, "trafficlightid" integer);
+CREATE FUNCTION dbo.usp_GetClient_List(ClientTypeID integer DEFAULT NULL, IsActive boolean DEFAULT NULL,
+        DBSearchText text DEFAULT NULL, IsInstaller boolean DEFAULT NULL, IsOwner boolean DEFAULT NULL,
+        HasActiveConfirmedServiceContract boolean DEFAULT NULL, IsManufacturer boolean DEFAULT NULL,
+        IsOther boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t.clientid, t.clientname, t.clienttypeid, t.isactive, t.keycontactname, t.isinstaller, t.isowner, t.clientref,
+           s.hascontract, t.ismanufacturer, t.isother, t.trafficlightid
+    FROM dbo.client t
+    CROSS JOIN LATERAL (SELECT EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.clientid = t.clientid
+                                       AND c.isconfirmed AND c.isactive) AS hascontract) s
+    WHERE ($1 IS NULL OR t.clienttypeid = $1)
+      AND (NOT coalesce($2, false) OR t.isactive)
+      AND ($3 IS NULL OR t.clientname ILIKE '%' || trim($3) || '%' OR t.clientref ILIKE '%' || trim($3) || '%')
+      AND (NOT coalesce($4, false) OR t.isinstaller)
+      AND (NOT coalesce($5, false) OR t.isowner)
+      AND (NOT coalesce($6, false) OR s.hascontract)
+      AND (NOT coalesce($7, false) OR t.ismanufacturer)
+      AND (NOT coalesce($8, false) OR t.isother)
+    ORDER BY t.clientname
+$$;
