@@ -67,7 +67,7 @@ Namespace Telerik.WinControls.UI
         Public Property DisplayMember As String
 
         Protected Friend Overrides Function CreateNativeColumn() As DataGridViewColumn
-            Return New DataGridViewComboBoxColumn With {.DataSource = DataSource, .ValueMember = ValueMember, .DisplayMember = DisplayMember, .DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing}
+            Return New DataGridViewComboBoxColumn With {.CellTemplate = New ChoiceComboBoxCell, .DataSource = DataSource, .ValueMember = ValueMember, .DisplayMember = DisplayMember, .DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing}
         End Function
 
         Protected Friend Overrides Sub UpdateNativeColumn(native As DataGridViewColumn)
@@ -77,6 +77,25 @@ Namespace Telerik.WinControls.UI
             combo.ValueMember = ValueMember
             combo.DisplayMember = DisplayMember
         End Sub
+    End Class
+
+    ''' <summary>A drop-down cell that turns a choice's shown text back into its value (Mono's cell parses the text itself).</summary>
+    Friend Class ChoiceComboBoxCell
+        Inherits DataGridViewComboBoxCell
+
+        ''' <summary>The row of the column's choices whose member holds the value given.</summary>
+        Friend Shared Function Choice(column As DataGridViewComboBoxColumn, value As Object, member As String) As DataRow
+            Dim choices = TryCast(column?.DataSource, DataTable)
+            If choices Is Nothing OrElse value Is Nothing OrElse IsDBNull(value) OrElse Not choices.Columns.Contains(member) Then Return Nothing
+            Return choices.Rows.Cast(Of DataRow)().FirstOrDefault(Function(r) String.Equals(Convert.ToString(r(member)), Convert.ToString(value)))
+        End Function
+
+        Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As TypeConverter, valueTypeConverter As TypeConverter) As Object
+            Dim column = TryCast(OwningColumn, DataGridViewComboBoxColumn)
+            Dim row = Choice(column, formattedValue, column?.DisplayMember)
+            If row IsNot Nothing AndAlso row.Table.Columns.Contains(column.ValueMember) Then Return row(column.ValueMember)
+            Return MyBase.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter)
+        End Function
     End Class
 
     Public Class GridViewCellEventArgs
@@ -123,12 +142,18 @@ Namespace Telerik.WinControls.UI
                                                              _isCommitting = False
                                                          End Try
                                                      End Sub
+            ' A choice picked in a drop-down cell is the cell's value at once (its text turned back into
+            ' the choice's value by ChoiceComboBoxCell).
+            AddHandler GridControl.EditingControlShowing, Sub(s, e)
+                                                              Dim combo = TryCast(e.Control, ComboBox)
+                                                              If combo Is Nothing Then Exit Sub
+                                                              RemoveHandler combo.SelectionChangeCommitted, AddressOf ComboChoiceCommitted
+                                                              AddHandler combo.SelectionChangeCommitted, AddressOf ComboChoiceCommitted
+                                                          End Sub
             ' A combo cell shows its choice's display member (Mono's combo cell shows the raw value).
             AddHandler GridControl.CellFormatting, Sub(s, e)
                                                        Dim combo = TryCast(If(e.ColumnIndex >= 0, GridControl.Columns(e.ColumnIndex), Nothing), DataGridViewComboBoxColumn)
-                                                       Dim choices = TryCast(combo?.DataSource, DataTable)
-                                                       If choices Is Nothing OrElse e.Value Is Nothing OrElse IsDBNull(e.Value) OrElse Not choices.Columns.Contains(combo.ValueMember) OrElse Not choices.Columns.Contains(combo.DisplayMember) Then Exit Sub
-                                                       Dim choice = choices.Rows.Cast(Of DataRow)().FirstOrDefault(Function(r) String.Equals(Convert.ToString(r(combo.ValueMember)), Convert.ToString(e.Value)))
+                                                       Dim choice = ChoiceComboBoxCell.Choice(combo, e.Value, combo?.ValueMember)
                                                        If choice Is Nothing Then Exit Sub
                                                        e.Value = Convert.ToString(choice(combo.DisplayMember))
                                                        e.FormattingApplied = True
@@ -176,6 +201,11 @@ Namespace Telerik.WinControls.UI
         End Property
 
         ''' <summary>Builds the shown columns from Columns.</summary>
+        Private Sub ComboChoiceCommitted(sender As Object, e As EventArgs)
+            GridControl.NotifyCurrentCellDirty(True)
+            GridControl.CommitEdit(DataGridViewDataErrorContexts.Commit)
+        End Sub
+
         Public Sub BuildColumns()
             ' The same columns again (a combo column given its choices) are updated in place, so a cell
             ' being edited keeps its column.
