@@ -14,6 +14,6 @@ mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe --port "$SQLPORT" --pg-port "
 mono stubs/SecurityWebService/bin/Debug/net48/SecurityWebService.exe --port "$SECPORT" --pg-port "$PGPORT" & sec=$!
 export LANG=en_GB.UTF-8 MONO_IOMAP=all GALROREN_DBSERVER="127.0.0.1,$SQLPORT" GALROREN_SECURITYWEBSERVICEURL="http://127.0.0.1:$SECPORT/"
 mono stubs/Scheduler/bin/Debug/net48/Scheduler.exe & sch=$!
-trap 'kill $sql $sec $sch 2>/dev/null; stubs/Sftp/sftp.sh --stop 2>/dev/null' EXIT
+trap 'kill $sql $sec $sch 2>/dev/null; stubs/Sftp/sftp.sh --port $SFTPPORT --stop 2>/dev/null' EXIT
 if [ -n "${DISPLAY:-}" ]; then x=""; else x="xvfb-run -a -s '-screen 0 1600x1000x24'"; fi
 eval $x mono 004_GALRORENMainScreens/src/bin/Debug/net48/GALROREN.Main.Screens.exe

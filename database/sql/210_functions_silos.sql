@@ -7292,31 +7292,6 @@ BEGIN
     END IF;
 END $$;
 
--- Silos/ReportFile_Pending
-CREATE TYPE dbo."usp_getreportfile_pending_row" AS ("clientid" integer, "clientref" text, "fromdate" date, "reportfileid" integer, "reporttypeid" integer, "reporttypename" text, "todate" date, "daterangetext" text, "ismonth" boolean);
-CREATE FUNCTION dbo."usp_getreportfile_pending"()
-RETURNS SETOF dbo."usp_getreportfile_pending_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientref",
-           t."fromdate",
-           t."reportfileid",
-           t."reporttypeid",
-           (SELECT x."reporttypename" FROM dbo."reporttype" x WHERE x."reporttypeid" = t."reporttypeid"),
-           t."todate",
-           t."daterangetext",
-           t."ismonth"
-    FROM dbo."reportfile" t
-    ORDER BY t."reportfileid"
-$$;
-
--- Silos/ReportFile_Refresh
-CREATE FUNCTION dbo."usp_processreportfile_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessReportFile_Refresh', NULL, NULL);
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ReportType
 -- ----------------------------------------------------------------------------------------------------

@@ -4,15 +4,15 @@
 # 127.0.0.1, SFTP only, with a local user logging in by password. Needs root (the user, sshd).
 #
 #   stubs/Sftp/sftp.sh --dir DIR --port PORT [--user NAME] [--password PW]   starts it (a daemon; DIR/sshd.pid)
-#   stubs/Sftp/sftp.sh --dir DIR --stop                                       stops the one of DIR
+#   stubs/Sftp/sftp.sh --dir DIR --stop (or --port PORT --stop)                stops the one of DIR
 #
 #   --dir       its folder: host key, config, log, and files/ the user's folders live in (GALROREN_SFTP_DIR,
-#               default /var/tmp/galroren/sftp); the RemoteServer rows' RootFolder lie under DIR/files
+#               default /var/tmp/galroren/sftp-PORT); the RemoteServer rows' RootFolder lie under DIR/files
 #   --port      loopback port (GALROREN_SFTP_PORT, default 54322)
 #   --user, --password
 #               the login (GALROREN_SFTP_USER / GALROREN_SFTP_PASSWORD, default galrorensftp / Sftp#2024)
 set -euo pipefail
-DIR="${GALROREN_SFTP_DIR:-/var/tmp/galroren/sftp}"
+DIR="${GALROREN_SFTP_DIR:-}"
 PORT="${GALROREN_SFTP_PORT:-54322}"
 SFTP_USER="${GALROREN_SFTP_USER:-galrorensftp}"
 SFTP_PASSWORD="${GALROREN_SFTP_PASSWORD:-Sftp#2024}"
@@ -28,6 +28,7 @@ while [ $# -gt 0 ]; do
         *) echo "sftp.sh: unknown option $1" >&2; exit 2 ;;
     esac
 done
+DIR="${DIR:-/var/tmp/galroren/sftp-$PORT}"
 mkdir -p "$DIR"
 DIR="$(cd "$DIR" && pwd)"
 if [ -f "$DIR/sshd.pid" ] && kill -0 "$(cat "$DIR/sshd.pid")" 2>/dev/null; then
