@@ -2913,14 +2913,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_assetstorage_row" LANGUAGE sql STABL
     ORDER BY t."clientinvoicelineid"
 $$;
 
--- Silos/ClientInvoiceLine_CalcAssetStorageRefresh
-CREATE FUNCTION dbo."usp_processclientinvoiceline_calcassetstoragerefresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_CalcAssetStorageRefresh', NULL, NULL);
-END $$;
-
 -- Silos/ClientInvoiceLine_CalcAssetStorageWeekRefresh
 CREATE FUNCTION dbo."usp_processclientinvoiceline_calcassetstorageweekrefresh"()
 RETURNS void LANGUAGE plpgsql AS $$

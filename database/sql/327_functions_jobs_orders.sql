@@ -203,3 +203,24 @@ BEGIN
     GET DIAGNOSTICS n = ROW_COUNT;
     RAISE NOTICE '% service step(s) refreshed', n;
 END $$;
+
+-- Silos/ClientInvoiceLine_CalcAssetStorageRefresh (job 784): one Storage Per Asset Per Week line (invoice line
+-- type 46) per asset storage, for the weeks begun from its start to its end (or today), made again while it is
+-- on no invoice; the client price refresh prices it.
+CREATE FUNCTION dbo.usp_ProcessClientInvoiceLine_CalcAssetStorageRefresh()
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE n integer;
+BEGIN
+    DELETE FROM dbo.ClientInvoiceLine x WHERE x.InvoiceLineTypeID = 46 AND x.ClientInvoiceID IS NULL;
+    INSERT INTO dbo.ClientInvoiceLine (ClientID, SalesOrderID, SalesOrderNo, AssetID, AssetSerialNo, AssetTypeID, AssetModelID, InvoiceLineTypeID,
+                                       ItemQty, ProcessedDate, ProcessedDateTime, FromDate, ToDate, IsAssetActivity, ConsignmentClientName)
+    SELECT l.ConsignmentClientID, l.SalesOrderID, l.SalesOrderNo, coalesce(s.AssetID, l.AssetID), l.AssetSerialNo, l.AssetTypeID, l.AssetModelID, 46,
+           ((coalesce(s.EndDate, current_date) - s.StartDate) / 7 + 1)::int, coalesce(s.EndDate, current_date), coalesce(s.EndDate, current_date),
+           s.StartDate, coalesce(s.EndDate, current_date), false, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = l.ConsignmentClientID)
+    FROM dbo.AssetStorage s JOIN dbo.SalesOrderLine l ON l.SalesOrderLineID = s.SalesOrderLineID
+    WHERE s.StartDate IS NOT NULL
+      AND NOT EXISTS (SELECT 1 FROM dbo.ClientInvoiceLine x WHERE x.InvoiceLineTypeID = 46 AND x.ClientInvoiceID IS NOT NULL
+                      AND x.AssetSerialNo = l.AssetSerialNo AND x.FromDate = s.StartDate);
+    GET DIAGNOSTICS n = ROW_COUNT;
+    RAISE NOTICE '% asset storage line(s)', n;
+END $$;
