@@ -1511,14 +1511,6 @@ $$;
 -- AssetStatusHistory
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/AssetStatusHistory_Refresh
-CREATE FUNCTION dbo."usp_processassetstatushistory_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStatusHistory_Refresh', NULL, NULL);
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetStorage
 -- ----------------------------------------------------------------------------------------------------

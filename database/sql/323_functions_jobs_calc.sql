@@ -174,3 +174,20 @@ CREATE FUNCTION dbo.usp_System_ProcessConfig_AssetEventFromDateTime()
 RETURNS void LANGUAGE sql AS $$
     UPDATE dbo.Config SET AssetEventFromDateTime = AssetEventToDateTime
 $$;
+
+-- Silos/AssetStatusHistory_Refresh (job 772): a dated row for each asset whose status differs from the last one
+-- its history holds.
+ALTER TABLE dbo.AssetStatusHistory ADD COLUMN IF NOT EXISTS AssetID integer, ADD COLUMN IF NOT EXISTS AssetStatusID integer,
+    ADD COLUMN IF NOT EXISTS StatusDateTime timestamp;
+CREATE FUNCTION dbo.usp_ProcessAssetStatusHistory_Refresh()
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE n integer;
+BEGIN
+    INSERT INTO dbo.AssetStatusHistory (AssetID, AssetStatusID, StatusDateTime)
+    SELECT a.AssetID, a.AssetStatusID, localtimestamp
+    FROM dbo.Asset a
+    WHERE a.AssetStatusID IS DISTINCT FROM (SELECT h.AssetStatusID FROM dbo.AssetStatusHistory h WHERE h.AssetID = a.AssetID
+                                            ORDER BY h.AssetStatusHistoryID DESC LIMIT 1);
+    GET DIAGNOSTICS n = ROW_COUNT;
+    RAISE NOTICE '% asset status change(s) recorded', n;
+END $$;
