@@ -1038,14 +1038,6 @@ $$;
 -- AssetStatusHistory
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/AssetStatusHistory_Refresh
-CREATE FUNCTION dbo."usp_processassetstatushistory_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetStatusHistory_Refresh', NULL, NULL);
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetStorage
 -- ----------------------------------------------------------------------------------------------------
@@ -2045,14 +2037,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_assetstorage_row" LANGUAGE sql STABL
     WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
     ORDER BY t."clientinvoicelineid"
 $$;
-
--- Silos/ClientInvoiceLine_CalcAssetStorageRefresh
-CREATE FUNCTION dbo."usp_processclientinvoiceline_calcassetstoragerefresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessClientInvoiceLine_CalcAssetStorageRefresh', NULL, NULL);
-END $$;
 
 -- Silos/ClientInvoiceLine_CalcAssetStorageWeekRefresh
 CREATE FUNCTION dbo."usp_processclientinvoiceline_calcassetstorageweekrefresh"()
@@ -5415,31 +5399,6 @@ BEGIN
     ELSE
         UPDATE dbo."reportfile" AS t SET "isactive" = coalesce($1, false) WHERE t."reportfileid" = $2;
     END IF;
-END $$;
-
--- Silos/ReportFile_Pending
-CREATE TYPE dbo."usp_getreportfile_pending_row" AS ("clientid" integer, "clientref" text, "fromdate" date, "reportfileid" integer, "reporttypeid" integer, "reporttypename" text, "todate" date, "daterangetext" text, "ismonth" boolean);
-CREATE FUNCTION dbo."usp_getreportfile_pending"()
-RETURNS SETOF dbo."usp_getreportfile_pending_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientref",
-           t."fromdate",
-           t."reportfileid",
-           t."reporttypeid",
-           (SELECT x."reporttypename" FROM dbo."reporttype" x WHERE x."reporttypeid" = t."reporttypeid"),
-           t."todate",
-           t."daterangetext",
-           t."ismonth"
-    FROM dbo."reportfile" t
-    ORDER BY t."reportfileid"
-$$;
-
--- Silos/ReportFile_Refresh
-CREATE FUNCTION dbo."usp_processreportfile_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessReportFile_Refresh', NULL, NULL);
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
