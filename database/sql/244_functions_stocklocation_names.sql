@@ -108,15 +108,15 @@ RETURNS SETOF dbo."usp_getasset_query_row" LANGUAGE sql STABLE AS $$
            t."assetserialno",
            (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."salesorderno",
+           coalesce(t."salesorderno", (SELECT coalesce(o.salesorderno, o.salesorderid) FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid)),
            t."salesorderlineid",
            t."dispatchorderno",
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
            t."servicecontractfullname",
            t."isinstock",
-           t."instockhandlingunitstocklocationname",
-           t."instockstocklocationfullname",
-           dbo.stocklocation_fullname(t."instockstocklocationstocklocationid"),
+           coalesce(t."instockhandlingunitstocklocationname", CASE WHEN p.stocklocationtypeid = 7 THEN p.stocklocationname END),
+           coalesce(t."instockstocklocationfullname", CASE WHEN t.isinstock THEN dbo.stocklocation_fullname(t.stocklayerstocklocationid) END),
+           dbo.stocklocation_fullname(coalesce(t."instockstocklocationstocklocationid", CASE WHEN p.stocklocationtypeid = 7 THEN p.parentstocklocationid ELSE p.stocklocationid END)),
            t."assetmatchtypetrafficlightid",
            t."trafficlightid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
@@ -124,7 +124,9 @@ RETURNS SETOF dbo."usp_getasset_query_row" LANGUAGE sql STABLE AS $$
            t."isnotconveyor",
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
-    FROM dbo."asset" t
+    FROM dbo."asset" t -- where its cage stands: a handling unit, or a place
+    LEFT JOIN dbo.stocklocation c ON c.stocklocationid = t.stockcagestocklocationid AND t.isinstock
+    LEFT JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
     WHERE ($1 IS NULL OR t."assetid" = $1)
     ORDER BY t."assetid"
 $$;
