@@ -107,7 +107,7 @@ BEGIN
         isstatementpending = t.missing = 0 AND c.statementapprovedtext IS NULL AND NOT c.isstatementcancelled AND NOT c.isstatementconfirmed,
         invoicestatusid = s.id, filterinvoicestatusid = s.id,
         invoicestatusname = CASE s.id WHEN 1 THEN 'Statement Pending Missing Prices' WHEN 2 THEN 'Statement Pending'
-            WHEN 3 THEN 'Statement Confirmed' WHEN 7 THEN 'Statement Approved' ELSE 'Statement Cancelled' END,
+            WHEN 3 THEN 'Statement Confirmed' WHEN 7 THEN 'Statement Approved' WHEN 10 THEN 'Invoice Sent' ELSE 'Statement Cancelled' END,
         trafficlightid = CASE s.id WHEN 1 THEN 3 WHEN 2 THEN 2 ELSE 1 END,
         invoiceref = coalesce(c.invoiceref, 'INV' || lpad(c.clientinvoiceid::text, 6, '0')),
         statementdate = coalesce(c.statementdate, current_date), statementversionno = coalesce(c.statementversionno, 1),
@@ -122,7 +122,8 @@ BEGIN
                                 AND NOT coalesce(l.hasclientprice, false)) AS missing,
                                (SELECT min(l.processeddate) FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = c0.clientinvoiceid) AS fromdate,
                                (SELECT max(l.processeddate) FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = c0.clientinvoiceid) AS todate) t
-    CROSS JOIN LATERAL (SELECT CASE WHEN c0.isstatementcancelled THEN 13 WHEN c0.statementapprovedtext IS NOT NULL THEN 7
+    CROSS JOIN LATERAL (SELECT CASE WHEN c0.isstatementcancelled THEN 13 WHEN coalesce(c0.isinvoicesent, false) THEN 10
+                                    WHEN c0.statementapprovedtext IS NOT NULL THEN 7
                                     WHEN c0.isstatementconfirmed THEN 3 WHEN t.missing > 0 THEN 1 ELSE 2 END AS id) s
     WHERE c.clientinvoiceid = c0.clientinvoiceid AND ($1 IS NULL OR c0.clientinvoiceid = $1);
 END $$;
