@@ -6180,44 +6180,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetactiontext_row" LANGUAGE sq
 $$;
 
 -- Silos/SalesOrderLine_ForeignAssetConfirmedList
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "labelclientname" text, "locationid" integer, "manufacturername" text, "originatorclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "manufactureyear" integer, "salesorderno" integer, "foreignassetstatusid" integer, "foreignassetstatusname" text, "destructionapproveddatetime" timestamp, "dispatchapproveddatetime" timestamp, "foreignassetoriginatorclientemailsentdatetime" timestamp, "moduleserialno" text, "manufacturerserialno" text, "originatorclientname" text, "locationname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetconfirmedlist"("assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "originatorclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "foreignassetstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assettypeid",
-           t."assettypename",
-           t."badgeclientname",
-           t."compositedeliverydate",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."labelclientname",
-           t."locationid",
-           t."manufacturername",
-           t."originatorclientid",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."trafficlightid",
-           t."manufactureyear",
-           t."salesorderno",
-           t."foreignassetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
-           t."destructionapproveddatetime",
-           t."dispatchapproveddatetime",
-           t."foreignassetoriginatorclientemailsentdatetime",
-           t."moduleserialno",
-           t."manufacturerserialno",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."consignmentclientid" = $3)
-      AND ($4 IS NULL OR t."locationid" = $4)
-      AND ($6 IS NULL OR t."salesorderid" = $6)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ForeignAssetConfirmedSummaryList
 
