@@ -197,7 +197,7 @@ Public Class SchedulerTests
                               "ci-" & suffix, clientID, line))
     Dim sftp As New GALROREN.Common.Helpers.SFTPHelper.SFTPHelper(RemoteServer.ConveyorSFTP)
     For Each name In {$"ci-{suffix}/front.jpg", $"ci-{suffix}/back.jpg", $"unknown-{suffix}/side.jpg"}
-      Dim local = Path.Combine(Path.GetTempPath(), Path.GetFileName(name))
+      Dim local = Path.Combine(Path.GetTempPath(), suffix & "-" & Path.GetFileName(name))
       File.WriteAllText(local, "photo " & name)
       Dim upload = sftp.UploadFile(local, name, True)
       Assert.False(upload.IsCriticalError, upload.CriticalErrorMessage)
