@@ -93,7 +93,7 @@ Namespace Layout.Panels
                             Dim viewCell As ViewCell = viewRow.ViewCells(cellCounter)
                             ' Column styles are added in cell order, so cell index and column
                             ' index line up.
-                            rowPanel.ColumnStyles.Add(New ColumnStyle(Fixed(viewCell.WidthSizeType), viewCell.Width))
+                            rowPanel.ColumnStyles.Add(New ColumnStyle(Fixed(viewCell.WidthSizeType, viewCell.Width), viewCell.Width))
                             If Not viewCell.Control Is Nothing _
                                 Then
                                 ' The cell's padding replaces the control's own padding only when
@@ -173,12 +173,13 @@ Namespace Layout.Panels
 #Region "Private Methods"
 
         ''' <summary>
-        ''' A view item sized AutoSize takes the size it names (a 41 high header row, a 30 wide button
-        ''' cell, the filter panel columns that the main form's collapse and expand switch by their
-        ''' width): the controls here report no size of their own to fit.
+        ''' A view item sized AutoSize that names a size of its own (a 41 high header row, a 30 wide
+        ''' button cell, the filter panel columns that the main form's collapse and expand switch by
+        ''' their width) takes that size: the controls here report no size of their own to fit. One
+        ''' left at the default 100 fits its content.
         ''' </summary>
-        Private Shared Function Fixed(sizeType As SizeType) As SizeType
-            Return If(sizeType = SizeType.AutoSize, SizeType.Absolute, sizeType)
+        Private Shared Function Fixed(sizeType As SizeType, size As Integer) As SizeType
+            Return If(sizeType = SizeType.AutoSize AndAlso size <> 100, SizeType.Absolute, sizeType)
         End Function
 
         ''' <summary>
@@ -187,8 +188,8 @@ Namespace Layout.Panels
         ''' </summary>
         Private Function AddPanel(viewItem As BaseViewItem, parentViewPanel As LayoutPanel, Optional parentRowIndex As Integer? = 0, Optional parentColumnIndex As Integer? = 0, Optional panelRowCount As Integer? = 1, Optional panelColumnCount As Integer? = 1) As LayoutPanel
 
-            parentViewPanel.ColumnStyles.Add(New ColumnStyle(Fixed(viewItem.WidthSizeType), viewItem.Width))
-            parentViewPanel.RowStyles.Add(New RowStyle(Fixed(viewItem.HeightSizeType), viewItem.Height))
+            parentViewPanel.ColumnStyles.Add(New ColumnStyle(Fixed(viewItem.WidthSizeType, viewItem.Width), viewItem.Width))
+            parentViewPanel.RowStyles.Add(New RowStyle(Fixed(viewItem.HeightSizeType, viewItem.Height), viewItem.Height))
 
             Dim childPanel As New LayoutPanel() With {.RowCount = panelRowCount, .ColumnCount = panelColumnCount, .Anchor = (AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right)}
 
