@@ -93,11 +93,7 @@ Namespace Layout.Panels
                             Dim viewCell As ViewCell = viewRow.ViewCells(cellCounter)
                             ' Column styles are added in cell order, so cell index and column
                             ' index line up.
-<<<<<<< HEAD
-                            rowPanel.ColumnStyles.Add(New ColumnStyle(FixedSizeType(viewCell.WidthSizeType), viewCell.Width))
-=======
                             rowPanel.ColumnStyles.Add(New ColumnStyle(Fixed(viewCell.WidthSizeType, viewCell.Width), viewCell.Width))
->>>>>>> h/i13
                             If Not viewCell.Control Is Nothing _
                                 Then
                                 ' The cell's padding replaces the control's own padding only when
@@ -177,13 +173,6 @@ Namespace Layout.Panels
 #Region "Private Methods"
 
         ''' <summary>
-<<<<<<< HEAD
-        ''' An AutoSize item sizes to its panel, which does not size to its own content (AutoSize False),
-        ''' so the item's size is taken as the fixed size it gives.
-        ''' </summary>
-        Private Shared Function FixedSizeType(sizeType As SizeType) As SizeType
-            Return If(sizeType = SizeType.AutoSize, SizeType.Absolute, sizeType)
-=======
         ''' A view item sized AutoSize that names a size of its own (a 41 high header row, a 30 wide
         ''' button cell, the filter panel columns that the main form's collapse and expand switch by
         ''' their width) takes that size: the controls here report no size of their own to fit. One
@@ -191,7 +180,6 @@ Namespace Layout.Panels
         ''' </summary>
         Private Shared Function Fixed(sizeType As SizeType, size As Integer) As SizeType
             Return If(sizeType = SizeType.AutoSize AndAlso size <> 100, SizeType.Absolute, sizeType)
->>>>>>> h/i13
         End Function
 
         ''' <summary>
@@ -200,13 +188,8 @@ Namespace Layout.Panels
         ''' </summary>
         Private Function AddPanel(viewItem As BaseViewItem, parentViewPanel As LayoutPanel, Optional parentRowIndex As Integer? = 0, Optional parentColumnIndex As Integer? = 0, Optional panelRowCount As Integer? = 1, Optional panelColumnCount As Integer? = 1) As LayoutPanel
 
-<<<<<<< HEAD
-            parentViewPanel.ColumnStyles.Add(New ColumnStyle(FixedSizeType(viewItem.WidthSizeType), viewItem.Width))
-            parentViewPanel.RowStyles.Add(New RowStyle(FixedSizeType(viewItem.HeightSizeType), viewItem.Height))
-=======
             parentViewPanel.ColumnStyles.Add(New ColumnStyle(Fixed(viewItem.WidthSizeType, viewItem.Width), viewItem.Width))
             parentViewPanel.RowStyles.Add(New RowStyle(Fixed(viewItem.HeightSizeType, viewItem.Height), viewItem.Height))
->>>>>>> h/i13
 
             Dim childPanel As New LayoutPanel() With {.RowCount = panelRowCount, .ColumnCount = panelColumnCount, .Anchor = (AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right)}
 
