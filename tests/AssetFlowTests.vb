@@ -2,6 +2,7 @@
 ' into a cage layer, processing, completing the layer, moving the cage, a transfer list and a stocktake.
 Imports GALROREN.Common.DAL
 Imports GALROREN.Common.DAL.Constants.Enums
+Imports RalnoRo.WinForms.Security
 Imports Xunit
 
 <Collection("database")>
@@ -143,6 +144,19 @@ Public Class AssetFlowTests
     Dim row = _dal.StockTake.Get(stocktake.ReturnValue).Data.Rows(0)
     Assert.True(row.Field(Of Boolean)(Silos.StockTake.Fields.ISCOMPLETE))
     Assert.Equal(1, row.Field(Of Integer)(Silos.StockTake.Fields.TOTALSTOCKTAKEASSETCOUNT))
+  End Sub
+
+End Class
+
+' The asset area's editors as the user meets them: the boxes they ask for take input.
+Public Class AssetAreaEditorTests
+
+  <Fact>
+  Public Sub CageLayerAndReceivedItemBoxesAreWritable()
+    Dim complete As New GALROREN.Main.Screens.StockLocation_Complete.Editor.Fields(New GALROREN.Main.Screens.StockLocation_Complete.Editor.Configuration())
+    Assert.Equal(PermissionType.FullAccess, complete.StockLayerStockLocationNameTextBox.ControlPermissions.CurrentPermissionType)
+    Dim received As New GALROREN.Main.Screens.PickListItem_Received.Editor.Fields(New GALROREN.Main.Screens.PickListItem_Received.Editor.Configuration())
+    Assert.Equal(PermissionType.FullAccess, received.ItemStockLocationNameTextBox.ControlPermissions.CurrentPermissionType)
   End Sub
 
 End Class

@@ -44,7 +44,7 @@ Namespace Stocktake.Details
             StockLocationMovement_StocktakeStockLocationIDFilterComboBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             StockLocationMovement_StocktakeStockLocationIDFilterComboBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.IsFilterLabel = True, .ForeColor = Drawing.Color.White, .Caption = "Stock Location Movement Stocktake Stock Location:"}
             StockLocationMovement_StocktakeStockLocationIDFilterComboBox_Label.ControlPermissions.DesignPermissionType = PermissionType.Editable
-            AllExpectedPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "AllExpectedPercentTextBox", .Height = 23}
+            AllExpectedPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "AllExpectedPercentTextBox", .Height = 23, .FormatString = "n1"}
             AllExpectedPercentTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             AllExpectedPercentTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             AllExpectedTextTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "All Expected Text:"}
@@ -54,7 +54,7 @@ Namespace Stocktake.Details
             AllExpectedTextTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             AllUnexpectedCountTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "All Unexpected Count:"}
             AllUnexpectedCountTextBox_Label.ControlPermissions.SecurityGroup = "Stocktake"
-            AllUnexpectedCountTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "AllUnexpectedCountTextBox", .Height = 23}
+            AllUnexpectedCountTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "AllUnexpectedCountTextBox", .Height = 23, .FormatString = "n0"}
             AllUnexpectedCountTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             AllUnexpectedCountTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             ConsignmentClientIDComboBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Consignment Client:"}
@@ -62,7 +62,7 @@ Namespace Stocktake.Details
             ConsignmentClientIDComboBox = New RalnoRo.WinForms.Controls.ComboBoxes.ComboBox With {.Name = "ConsignmentClientIDComboBox", .Height = 23}
             ConsignmentClientIDComboBox.ControlPermissions.SecurityGroup = "Stocktake"
             ConsignmentClientIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
-            ExpectedInDifferentHUPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "ExpectedInDifferentHUPercentTextBox", .Height = 23}
+            ExpectedInDifferentHUPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "ExpectedInDifferentHUPercentTextBox", .Height = 23, .FormatString = "n1"}
             ExpectedInDifferentHUPercentTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             ExpectedInDifferentHUPercentTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             ExpectedInDifferentHUTextTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Expected In Different HU Text:"}
@@ -72,7 +72,7 @@ Namespace Stocktake.Details
             ExpectedInDifferentHUTextTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             ExpectedInUnexpectedHUCountTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Expected In Unexpected HU Count:"}
             ExpectedInUnexpectedHUCountTextBox_Label.ControlPermissions.SecurityGroup = "Stocktake"
-            ExpectedInUnexpectedHUCountTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "ExpectedInUnexpectedHUCountTextBox", .Height = 23}
+            ExpectedInUnexpectedHUCountTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "ExpectedInUnexpectedHUCountTextBox", .Height = 23, .FormatString = "n0"}
             ExpectedInUnexpectedHUCountTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             ExpectedInUnexpectedHUCountTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             LocationIDComboBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Location:"}
@@ -82,10 +82,10 @@ Namespace Stocktake.Details
             LocationIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             MissingFromUnexpectedHUCountTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Missing From Unexpected HU Count:"}
             MissingFromUnexpectedHUCountTextBox_Label.ControlPermissions.SecurityGroup = "Stocktake"
-            MissingFromUnexpectedHUCountTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "MissingFromUnexpectedHUCountTextBox", .Height = 23}
+            MissingFromUnexpectedHUCountTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "MissingFromUnexpectedHUCountTextBox", .Height = 23, .FormatString = "n0"}
             MissingFromUnexpectedHUCountTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             MissingFromUnexpectedHUCountTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
-            MissingInMissingHUPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "MissingInMissingHUPercentTextBox", .Height = 23}
+            MissingInMissingHUPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "MissingInMissingHUPercentTextBox", .Height = 23, .FormatString = "n1"}
             MissingInMissingHUPercentTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             MissingInMissingHUPercentTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             MissingInMissingHUTextTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Missing In Missing HU Text:"}
@@ -93,7 +93,7 @@ Namespace Stocktake.Details
             MissingInMissingHUTextTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "MissingInMissingHUTextTextBox", .Height = 23}
             MissingInMissingHUTextTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             MissingInMissingHUTextTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
-            MissingPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "MissingPercentTextBox", .Height = 23}
+            MissingPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "MissingPercentTextBox", .Height = 23, .FormatString = "n1"}
             MissingPercentTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             MissingPercentTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             MissingTextTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Missing Text:"}
@@ -101,7 +101,7 @@ Namespace Stocktake.Details
             MissingTextTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "MissingTextTextBox", .Height = 23}
             MissingTextTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             MissingTextTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
-            PendingInPendingHUPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "PendingInPendingHUPercentTextBox", .Height = 23}
+            PendingInPendingHUPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "PendingInPendingHUPercentTextBox", .Height = 23, .FormatString = "n1"}
             PendingInPendingHUPercentTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             PendingInPendingHUPercentTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             PendingInPendingHUTextTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Pending In Pending HU Text:"}
@@ -111,10 +111,10 @@ Namespace Stocktake.Details
             PendingInPendingHUTextTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
             PendingInUnexpectedHUCountTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Pending In Unexpected HU Count:"}
             PendingInUnexpectedHUCountTextBox_Label.ControlPermissions.SecurityGroup = "Stocktake"
-            PendingInUnexpectedHUCountTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "PendingInUnexpectedHUCountTextBox", .Height = 23}
+            PendingInUnexpectedHUCountTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.Name = "PendingInUnexpectedHUCountTextBox", .Height = 23, .FormatString = "n0"}
             PendingInUnexpectedHUCountTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             PendingInUnexpectedHUCountTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
-            PendingPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "PendingPercentTextBox", .Height = 23}
+            PendingPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "PendingPercentTextBox", .Height = 23, .FormatString = "n1"}
             PendingPercentTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             PendingPercentTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             PendingTextTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Pending Text:"}
@@ -142,7 +142,7 @@ Namespace Stocktake.Details
             StockTakeTypeIDComboBox = New RalnoRo.WinForms.Controls.ComboBoxes.ComboBox With {.Name = "StockTakeTypeIDComboBox", .Height = 23}
             StockTakeTypeIDComboBox.ControlPermissions.SecurityGroup = "Stocktake"
             StockTakeTypeIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
-            FoundInAssetAuditPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "FoundInAssetAuditPercentTextBox", .Height = 23}
+            FoundInAssetAuditPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "FoundInAssetAuditPercentTextBox", .Height = 23, .FormatString = "n1"}
             FoundInAssetAuditPercentTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             FoundInAssetAuditPercentTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             FoundInAssetAuditTextTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Found In Asset Audit Text:"}
@@ -150,7 +150,7 @@ Namespace Stocktake.Details
             FoundInAssetAuditTextTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "FoundInAssetAuditTextTextBox", .Height = 23}
             FoundInAssetAuditTextTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             FoundInAssetAuditTextTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
-            MissingFromAssetAuditPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "MissingFromAssetAuditPercentTextBox", .Height = 23}
+            MissingFromAssetAuditPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "MissingFromAssetAuditPercentTextBox", .Height = 23, .FormatString = "n1"}
             MissingFromAssetAuditPercentTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             MissingFromAssetAuditPercentTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             MissingFromAssetAuditTextTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Missing From Asset Audit Text:"}
@@ -158,7 +158,7 @@ Namespace Stocktake.Details
             MissingFromAssetAuditTextTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "MissingFromAssetAuditTextTextBox", .Height = 23}
             MissingFromAssetAuditTextTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             MissingFromAssetAuditTextTextBox.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
-            PendingInAssetAuditPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "PendingInAssetAuditPercentTextBox", .Height = 23}
+            PendingInAssetAuditPercentTextBox = New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.Name = "PendingInAssetAuditPercentTextBox", .Height = 23, .FormatString = "n1"}
             PendingInAssetAuditPercentTextBox.ControlPermissions.SecurityGroup = "Stocktake"
             PendingInAssetAuditPercentTextBox.ControlPermissions.DesignPermissionType = PermissionType.Editable
             PendingInAssetAuditTextTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Caption = "Pending In Asset Audit Text:"}
