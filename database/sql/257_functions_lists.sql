@@ -4,7 +4,11 @@
 
 -- FilterSalesOrderStatusID is a SalesOrderStatus, or -1 all not cancelled, -2 all not complete (cancelled, order
 -- complete or fully invoiced); the delivery dates are the actual delivery date, else the scheduled one; DBSearchText
--- is a consignment number or a receipt (weighbridge ticket) reference.
+-- is a consignment number or a receipt (weighbridge ticket) reference. The two composite values are offered by the
+-- status filter (usp_GetSalesOrderStatus), which the list preselects at -2.
+INSERT INTO dbo.salesorderstatus (salesorderstatusid, salesorderstatusname) VALUES (-1, 'All Not Cancelled'),
+    (-2, 'All Not Complete')
+ON CONFLICT (salesorderstatusid) DO NOTHING;
 CREATE TYPE dbo."usp_getsalesorder_list_row" AS ("canhavedelivery" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "compositedeliverydate" date, "consignmentclientid" integer, "consignmentclientname" text, "deliverypalletcount" integer, "expectedpalletcount" integer, "filtersalesorderstatusid" integer, "ischargeable" boolean, "isnonconforming" boolean, "loadno" integer, "locationid" integer, "locationname" text, "orderdate" date, "originatorclientid" integer, "originatorclientname" text, "repatriatedfromclientname" text, "salesorderid" integer, "salesorderlinealloriginalassetcount" integer, "salesorderlinecheckedincount" integer, "salesorderloadid" integer, "salesorderno" integer, "salesorderstatusname" text, "salesordertypeid" integer, "salesordertypename" text, "scheduledcollectiondate" date, "shortordernotes" text, "trafficlightid" integer, "unloadedweight" numeric, "weighbridgeticketname" text);
 CREATE FUNCTION dbo.usp_GetSalesOrder_List(DeliveryFromDate date DEFAULT NULL, DeliveryToDate date DEFAULT NULL,
         ConsignmentClientID integer DEFAULT NULL, OriginatorClientID integer DEFAULT NULL,

@@ -109,6 +109,13 @@ Namespace Telerik.WinControls.UI
 
         Private ReadOnly _button As New Button With {.Dock = DockStyle.Fill, .UseVisualStyleBackColor = True}
 
+        ' A button given no size (a selector's ">>", docked at the top of its cell) is a usual button's height, not 0.
+        Protected Overrides ReadOnly Property DefaultSize As Size
+            Get
+                Return New Size(110, 24)
+            End Get
+        End Property
+
         Public Sub New()
             Controls.Add(_button)
             ButtonElement = New RadButtonElement With {.HostControl = _button}
