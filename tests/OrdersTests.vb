@@ -186,4 +186,24 @@ Public Class OrdersTests
     Assert.Equal(2L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0 AND AssetStatusID = 7 AND DispatchedDate IS NOT NULL", dispatchOrderId)))
   End Sub
 
+  ''' <summary>
+  ''' The Consignment Order and Client lists keep what their filters ask: an order by its number, outstanding
+  ''' orders without the cancelled one, owners (a client whose Owner type is ticked) by part of their name.
+  ''' </summary>
+  <Fact>
+  Public Sub ListFiltersKeepTheOrdersAndClientsAsked()
+    Dim dal = OpenDataLayer(_db)
+    Dim a = NewOrder(_db, "Filtered owner " & Guid.NewGuid().ToString("N"))
+    Dim b = NewOrder(_db, "Filtered other " & Guid.NewGuid().ToString("N"))
+    Scalar(_db, "UPDATE dbo.SalesOrder SET SalesOrderNo = @p0 + 900000 WHERE SalesOrderID = @p0", a.SalesOrderID)
+    Scalar(_db, "UPDATE dbo.SalesOrder SET SalesOrderStatusID = 7 WHERE SalesOrderID = @p0", b.SalesOrderID)
+    Assert.True(dal.ClientTypeItem_IsSelected.Execute(a.ClientID, 1, True).Success)
+    dal.ExpireAllCache()
+
+    Dim ids = Function(c As Framework.CacheItem, column As String) c.Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(column)).ToArray()
+    Assert.Equal({a.SalesOrderID}, ids(dal.SalesOrder_List.Get(DBSearchText:=CStr(a.SalesOrderID + 900000)), "SalesOrderID"))
+    Assert.Empty(ids(dal.SalesOrder_List.Get(ConsignmentClientID:=b.ClientID, FilterSalesOrderStatusID:=-2), "SalesOrderID"))
+    Assert.Equal({a.ClientID}, ids(dal.Client_List.Get(DBSearchText:="Filtered ", IsOwner:=True), "ClientID"))
+  End Sub
+
 End Class
