@@ -185,6 +185,9 @@ Namespace Telerik.WinControls.UI
             AddHandler InnerTextBox.MouseDown, Sub(s, e) OnMouseDown(e)
             AddHandler InnerTextBox.GotFocus, Sub(s, e) OnGotFocus(e)
             AddHandler InnerTextBox.LostFocus, Sub(s, e) OnLostFocus(e)
+            ' Mono gives a multi-line box its first height again when its window is made (a page or
+            ' dialog shown later), leaving only its scroll bar: the box is laid out to fill again.
+            AddHandler InnerTextBox.SizeChanged, Sub(s, e) If InnerTextBox.Multiline AndAlso InnerTextBox.Height < ClientSize.Height - Padding.Vertical Then PerformLayout()
         End Sub
 
         Protected Overridable Sub OnInnerTextChanged(e As EventArgs)
