@@ -30,7 +30,7 @@ Namespace Controls.Grids
         HiddenField = ValueCell
         SystemColumn = ValueCell
         HiddenColumn = ValueCell
-        HiddenText = ValueCell
+        HiddenText = Text ' shown where the screens give it a caption (stocktake and VAT rate lists), as a text column
         HiddenInteger = ValueCell
         RadGridViewTextBoxColumn = TextBox
         TextBoxColumn = TextBox
