@@ -8711,42 +8711,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagecount_row" LANGUAGE sql STABLE 
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_StockCageMixedAssetList
-CREATE TYPE dbo."usp_getstocklocation_stockcagemixedassetlist_row" AS ("assetcount" integer, "filterassetserialno" text, "filterconsignmentclientid" integer, "filterdispatchorderid" integer, "filtersalesorderid" integer, "filterservicecontractid" integer, "hasmixedasset" boolean, "hasmixedassetmodel" boolean, "hasmixedassetstatus" boolean, "hasmixedassettype" boolean, "hasmixedconsignmentclient" boolean, "hasmixedservicecontract" boolean, "isselected" boolean, "layercount" integer, "locationid" integer, "stockcagestocklocationid" integer, "stocklocationname" text, "isinternal" boolean, "isnotinternal" boolean, "handlingunitstocklocationname" text, "stocktakeid" integer, "hasmixedfailurecategory" boolean, "hasmixedforeignasset" boolean, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "hasmixedownerclient" boolean, "hasmixedrepatriation" boolean);
-CREATE FUNCTION dbo."usp_getstocklocation_stockcagemixedassetlist"("filterassetserialno" text DEFAULT NULL, "filterconsignmentclientid" integer DEFAULT NULL, "filterdispatchorderid" integer DEFAULT NULL, "filtersalesorderid" integer DEFAULT NULL, "filterservicecontractid" integer DEFAULT NULL, "hasmixedasset" boolean DEFAULT NULL, "hasmixedassetmodel" boolean DEFAULT NULL, "hasmixedassetstatus" boolean DEFAULT NULL, "hasmixedassettype" boolean DEFAULT NULL, "hasmixedconsignmentclient" boolean DEFAULT NULL, "hasmixedservicecontract" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "isnotinternal" boolean DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, "hasmixedfailurecategory" boolean DEFAULT NULL, "hasmixedforeignasset" boolean DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "hasmixedownerclient" boolean DEFAULT NULL, "hasmixedrepatriation" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_stockcagemixedassetlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetcount",
-           t."filterassetserialno",
-           t."filterconsignmentclientid",
-           t."filterdispatchorderid",
-           t."filtersalesorderid",
-           t."filterservicecontractid",
-           t."hasmixedasset",
-           t."hasmixedassetmodel",
-           t."hasmixedassetstatus",
-           t."hasmixedassettype",
-           t."hasmixedconsignmentclient",
-           t."hasmixedservicecontract",
-           t."isselected",
-           t."layercount",
-           t."locationid",
-           t."stockcagestocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           t."isinternal",
-           t."isnotinternal",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."handlingunitstocklocationid"),
-           t."stocktakeid",
-           t."hasmixedfailurecategory",
-           t."hasmixedforeignasset",
-           t."stocklocationstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."hasmixedownerclient",
-           t."hasmixedrepatriation"
-    FROM dbo."stocklocation" t
-    WHERE ($12 IS NULL OR t."locationid" = $12)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_StockLocation
 CREATE FUNCTION dbo."usp_savestocklocation_stocklocation"()
 RETURNS void LANGUAGE plpgsql AS $$

@@ -586,3 +586,40 @@ RETURNS SETOF dbo."usp_getmovement_list_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."addeddatetime"::date >= $1) AND ($2 IS NULL OR t."addeddatetime"::date <= $2) AND ($3 IS NULL OR t."assetmodelid" = $3) AND ($4 IS NULL OR upper(t."assetserialno") = upper(btrim($4))) AND ($5 IS NULL OR t."assettypeid" = $5) AND ($6 IS NULL OR t."consignmentclientid" = $6) AND ($7 IS NULL OR t."manufacturerid" = $7) AND ($8 IS NULL OR t."movementtypeid" = $8)
     ORDER BY t."movementid"
 $$;
+
+-- Select Stock Cages: the cages of a location (its place, handling unit, name, the assets in them) with what
+-- their assets mix; a cage on the stocktake is selected.
+CREATE TYPE dbo."usp_getstocklocation_stockcagemixedassetlist_row" AS ("assetcount" integer, "filterassetserialno" text, "filterconsignmentclientid" integer, "filterdispatchorderid" integer, "filtersalesorderid" integer, "filterservicecontractid" integer, "hasmixedasset" boolean, "hasmixedassetmodel" boolean, "hasmixedassetstatus" boolean, "hasmixedassettype" boolean, "hasmixedconsignmentclient" boolean, "hasmixedservicecontract" boolean, "isselected" boolean, "layercount" integer, "locationid" integer, "stockcagestocklocationid" integer, "stocklocationname" text, "isinternal" boolean, "isnotinternal" boolean, "handlingunitstocklocationname" text, "stocktakeid" integer, "hasmixedfailurecategory" boolean, "hasmixedforeignasset" boolean, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "hasmixedownerclient" boolean, "hasmixedrepatriation" boolean);
+CREATE FUNCTION dbo.usp_GetStockLocation_StockCageMixedAssetList(filterassetserialno text DEFAULT NULL, filterconsignmentclientid integer DEFAULT NULL,
+        filterdispatchorderid integer DEFAULT NULL, filtersalesorderid integer DEFAULT NULL, filterservicecontractid integer DEFAULT NULL,
+        hasmixedasset boolean DEFAULT NULL, hasmixedassetmodel boolean DEFAULT NULL, hasmixedassetstatus boolean DEFAULT NULL,
+        hasmixedassettype boolean DEFAULT NULL, hasmixedconsignmentclient boolean DEFAULT NULL, hasmixedservicecontract boolean DEFAULT NULL,
+        locationid integer DEFAULT NULL, stocklocationname text DEFAULT NULL, isnotinternal boolean DEFAULT NULL,
+        handlingunitstocklocationname text DEFAULT NULL, stocktakeid integer DEFAULT NULL, hasmixedfailurecategory boolean DEFAULT NULL,
+        hasmixedforeignasset boolean DEFAULT NULL, stocklocationstocklocationid integer DEFAULT NULL, hasmixedownerclient boolean DEFAULT NULL,
+        hasmixedrepatriation boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_stockcagemixedassetlist_row" LANGUAGE sql STABLE AS $$
+    SELECT c.assetcount, $1, $2, $3, $4, $5, (m.models > 1 OR m.types > 1 OR m.statuses > 1 OR m.clients > 1 OR m.contracts > 1 OR m.failures > 1 OR m.foreign > 1 OR m.owners > 1 OR m.repats > 1), m.models > 1, m.statuses > 1, m.types > 1, m.clients > 1,
+           m.contracts > 1, EXISTS (SELECT 1 FROM dbo.stocktakestocklocation s WHERE s.stocktakeid = $16 AND s.stocklocationid = c.stocklocationid),
+           c.layercount, c.locationid, c.stocklocationid, c.stocklocationname, coalesce(c.isinternal, false), NOT coalesce(c.isinternal, false),
+           h.stocklocationname, $16, m.failures > 1, m.foreign > 1, p.stocklocationid, p.stocklocationname, m.owners > 1, m.repats > 1
+    FROM dbo.stocklocation c
+    LEFT JOIN dbo.stocklocation h ON h.stocklocationid = c.parentstocklocationid AND h.stocklocationtypeid = 7
+    LEFT JOIN dbo.stocklocation p ON p.stocklocationid = CASE WHEN h.stocklocationid IS NULL THEN c.parentstocklocationid ELSE h.parentstocklocationid END
+    CROSS JOIN LATERAL (SELECT count(DISTINCT a.assetmodelid) models, count(DISTINCT a.assettypeid) types, count(DISTINCT a.assetstatusid) statuses,
+            count(DISTINCT a.consignmentclientid) clients, count(DISTINCT a.servicecontractid) contracts, count(DISTINCT a.failurecategoryid) failures,
+            count(DISTINCT coalesce(a.isforeignasset, false)) AS foreign, count(DISTINCT a.ownerclientid) owners,
+            count(DISTINCT (SELECT x.isrepatriation FROM dbo.servicecontract x WHERE x.servicecontractid = a.servicecontractid)) repats,
+            bool_or(upper(a.assetserialno) = upper(btrim($1))) serial, bool_or(a.consignmentclientid = $2) client,
+            bool_or(a.dispatchorderid = $3) dispatch, bool_or(a.salesorderid = $4) salesorder, bool_or(a.servicecontractid = $5) contract
+        FROM dbo.asset a WHERE a.stockcagestocklocationid = c.stocklocationid AND a.isinstock) m
+    WHERE c.stocklocationtypeid = 3 AND coalesce(c.isactive, true) AND ($12 IS NULL OR c.locationid = $12)
+      AND (nullif(btrim($13), '') IS NULL OR upper(c.stocklocationname) = upper(btrim($13))) AND (NOT coalesce($14, false) OR NOT coalesce(c.isinternal, false))
+      AND (nullif(btrim($15), '') IS NULL OR upper(h.stocklocationname) = upper(btrim($15))) AND ($19 IS NULL OR p.stocklocationid = $19)
+      AND (nullif(btrim($1), '') IS NULL OR m.serial) AND ($2 IS NULL OR m.client) AND ($3 IS NULL OR m.dispatch) AND ($4 IS NULL OR m.salesorder) AND ($5 IS NULL OR m.contract)
+      AND (NOT coalesce($6, false) OR (m.models > 1 OR m.types > 1 OR m.statuses > 1 OR m.clients > 1 OR m.contracts > 1 OR m.failures > 1 OR m.foreign > 1 OR m.owners > 1 OR m.repats > 1)) AND (NOT coalesce($7, false) OR m.models > 1)
+      AND (NOT coalesce($8, false) OR m.statuses > 1) AND (NOT coalesce($9, false) OR m.types > 1) AND (NOT coalesce($10, false) OR m.clients > 1)
+      AND (NOT coalesce($11, false) OR m.contracts > 1) AND (NOT coalesce($17, false) OR m.failures > 1) AND (NOT coalesce($18, false) OR m.foreign > 1)
+      AND (NOT coalesce($20, false) OR m.owners > 1) AND (NOT coalesce($21, false) OR m.repats > 1)
+    ORDER BY c.stocklocationid
+$$;
