@@ -188,7 +188,8 @@ Public Class OrdersTests
 
   ''' <summary>
   ''' The Consignment Order and Client lists keep what their filters ask: an order by its number, outstanding
-  ''' orders without the cancelled one, owners (a client whose Owner type is ticked) by part of their name.
+  ''' orders without the cancelled one, the order picker's search by number, owners (a client whose Owner type is
+  ''' ticked) by part of their name.
   ''' </summary>
   <Fact>
   Public Sub ListFiltersKeepTheOrdersAndClientsAsked()
@@ -203,6 +204,7 @@ Public Class OrdersTests
     Dim ids = Function(c As Framework.CacheItem, column As String) c.Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(column)).ToArray()
     Assert.Equal({a.SalesOrderID}, ids(dal.SalesOrder_List.Get(DBSearchText:=CStr(a.SalesOrderID + 900000)), "SalesOrderID"))
     Assert.Empty(ids(dal.SalesOrder_List.Get(ConsignmentClientID:=b.ClientID, FilterSalesOrderStatusID:=-2), "SalesOrderID"))
+    Assert.Equal({a.SalesOrderID}, ids(dal.SalesOrder_Search.Get(CStr(a.SalesOrderID + 900000)), "SalesOrderID"))
     Assert.Equal({a.ClientID}, ids(dal.Client_List.Get(DBSearchText:="Filtered ", IsOwner:=True), "ClientID"))
   End Sub
 

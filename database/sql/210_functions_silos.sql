@@ -5661,31 +5661,6 @@ RETURNS SETOF dbo."usp_getsalesorder_salesorderloadlist_row" LANGUAGE sql STABLE
     ORDER BY t."salesorderid"
 $$;
 
--- Silos/SalesOrder_Search
-CREATE TYPE dbo."usp_getsalesorder_search_row" AS ("consignmentclientid" integer, "salesorderid" integer, "compositedeliverydate" date, "consignmentclientname" text, "originatorclientname" text, "salesorderno" integer, "salesorderstatusname" text, "salesorderfullname" text, "trafficlightid" integer, "weighbridgeticketname" text, "locationname" text, "isunconfirmed" boolean, "isincoming" boolean, "isseparate" boolean, "isnotfullyinvoiced" boolean);
-CREATE FUNCTION dbo."usp_getsalesorder_search"("dbsearchtext" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "isunconfirmed" boolean DEFAULT NULL, "isincoming" boolean DEFAULT NULL, "isseparate" boolean DEFAULT NULL, "isnotfullyinvoiced" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_search_row" LANGUAGE sql STABLE AS $$
-    SELECT t."consignmentclientid",
-           t."salesorderid",
-           t."compositedeliverydate",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."salesorderno",
-           (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
-           t."salesorderfullname",
-           t."trafficlightid",
-           t."weighbridgeticketname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."isunconfirmed",
-           t."isincoming",
-           t."isseparate",
-           t."isnotfullyinvoiced"
-    FROM dbo."salesorder" t
-    WHERE ($2 IS NULL OR t."consignmentclientid" = $2)
-      AND ($3 IS NULL OR t."salesorderid" = $3)
-    ORDER BY t."salesorderid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderAssetType
 -- ----------------------------------------------------------------------------------------------------

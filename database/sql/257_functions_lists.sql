@@ -76,3 +76,29 @@ RETURNS SETOF dbo."usp_getclient_list_row" LANGUAGE sql STABLE AS $$
       AND (NOT coalesce($8, false) OR t.isother)
     ORDER BY t.clientname
 $$;
+
+-- The Consignment Order picker (Silos/SalesOrder_Search, screen SalesOrder.Selector): the orders of the client given
+-- whose number, receipt reference or client name holds the search text; each ticked flag keeps only unconfirmed
+-- (Open), incoming, separately invoiced (invoice requirement Separate, 3) or not fully invoiced (status 12) orders.
+CREATE TYPE dbo."usp_getsalesorder_search_row" AS ("consignmentclientid" integer, "salesorderid" integer, "compositedeliverydate" date, "consignmentclientname" text, "originatorclientname" text, "salesorderno" integer, "salesorderstatusname" text, "salesorderfullname" text, "trafficlightid" integer, "weighbridgeticketname" text, "locationname" text, "isunconfirmed" boolean, "isincoming" boolean, "isseparate" boolean, "isnotfullyinvoiced" boolean);
+CREATE FUNCTION dbo.usp_GetSalesOrder_Search(DBSearchText text DEFAULT NULL, ConsignmentClientID integer DEFAULT NULL,
+        SalesOrderID integer DEFAULT NULL, IsUnconfirmed boolean DEFAULT NULL, IsIncoming boolean DEFAULT NULL,
+        IsSeparate boolean DEFAULT NULL, IsNotFullyInvoiced boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorder_search_row" LANGUAGE sql STABLE AS $$
+    SELECT s.* FROM (
+        SELECT t.consignmentclientid, t.salesorderid, coalesce(t.actualdeliverydatetime::date, t.scheduleddeliverydate), c.clientname,
+               (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.originatorclientid), t.salesorderno,
+               (SELECT x.salesorderstatusname FROM dbo.salesorderstatus x WHERE x.salesorderstatusid = t.salesorderstatusid),
+               coalesce(t.salesorderfullname, t.salesorderno || ' - ' || c.clientname), t.trafficlightid, t.weighbridgeticketname,
+               (SELECT x.locationname FROM dbo.location x WHERE x.locationid = t.locationid),
+               coalesce(t.salesorderstatusid, 1) = 1 AS isunconfirmed, coalesce(t.salesordertypeid, 1) = 1 AS isincoming,
+               coalesce(t.clientinvoicegrouptypeid = 3, false) AS isseparate, t.salesorderstatusid IS DISTINCT FROM 12 AS isnotfullyinvoiced
+        FROM dbo.salesorder t LEFT JOIN dbo.client c ON c.clientid = t.consignmentclientid
+        WHERE ($2 IS NULL OR t.consignmentclientid = $2) AND ($3 IS NULL OR t.salesorderid = $3)
+          AND ($1 IS NULL OR t.salesorderno::text = trim($1) OR t.weighbridgeticketname ILIKE '%' || trim($1) || '%'
+               OR c.clientname ILIKE '%' || trim($1) || '%')
+    ) s
+    WHERE (NOT coalesce($4, false) OR s.isunconfirmed) AND (NOT coalesce($5, false) OR s.isincoming)
+      AND (NOT coalesce($6, false) OR s.isseparate) AND (NOT coalesce($7, false) OR s.isnotfullyinvoiced)
+    ORDER BY s.salesorderid
+$$;
