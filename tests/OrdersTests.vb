@@ -208,4 +208,22 @@ Public Class OrdersTests
     Assert.Equal({a.ClientID}, ids(dal.Client_List.Get(DBSearchText:="Filtered ", IsOwner:=True), "ClientID"))
   End Sub
 
+  ''' <summary>
+  ''' Confirming a client's active service contract makes it a consignment client: Add Consignment Order lists only
+  ''' clients with an active confirmed contract.
+  ''' </summary>
+  <Fact>
+  Public Sub ConfirmedServiceContractMakesTheClientAConsignmentClient()
+    Dim dal = OpenDataLayer(_db)
+    Dim clientId = NewOrder(_db, "Contracted " & Guid.NewGuid().ToString("N")).ClientID
+    Scalar(_db, "UPDATE dbo.Client SET IsActive = true WHERE ClientID = @p0", clientId)
+    Dim contract = dal.ServiceContract.Save(Nothing, clientId, True, Nothing, Nothing, "Contract " & clientId, Nothing, True, Nothing, True)
+    Assert.True(contract.Success, contract.ErrorMessage)
+    Assert.True(dal.ServiceContract_Confirm.Execute(CInt(contract.ReturnValue)).Success)
+    dal.ExpireAllCache()
+
+    Dim consignmentClients = dal.Client_SimpleList.Get(Nothing, True, False, False, False, True, False, False, False, Nothing)
+    Assert.Contains(clientId, consignmentClients.Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("ClientID")))
+  End Sub
+
 End Class

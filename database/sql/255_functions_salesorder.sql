@@ -215,6 +215,10 @@ RETURNS void LANGUAGE sql AS $$
         servicecontractstatusname = CASE WHEN coalesce($2, false) THEN 'Pending' ELSE 'Confirmed' END,
         trafficlightid = CASE WHEN coalesce($2, false) THEN 2 ELSE 1 END
     WHERE s.servicecontractid = $1;
+    -- the client's consignment orders need an active confirmed contract (Client_SimpleList)
+    UPDATE dbo.client c SET hasactiveconfirmedservicecontract = EXISTS (SELECT 1 FROM dbo.servicecontract x
+        WHERE x.clientid = c.clientid AND x.isconfirmed AND x.isactive)
+    WHERE c.clientid = (SELECT s.clientid FROM dbo.servicecontract s WHERE s.servicecontractid = $1);
 $$;
 
 -- Update Service Contracts / owner: a line's original details and service contract, or its owner.
