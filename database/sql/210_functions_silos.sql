@@ -1379,28 +1379,6 @@ RETURNS SETOF dbo."usp_getclient_simple_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."clientid"
 $$;
 
--- Silos/Client_SimpleList
-CREATE TYPE dbo."usp_getclient_simplelist_row" AS ("clientid" integer, "clientname" text, "isactive" boolean, "isnotother" boolean, "hasclientassetimport" boolean, "hasservicecontract" boolean, "hasactiveconfirmedservicecontract" boolean, "ismanufacturer" boolean, "ismixedrepatstockcage" boolean, "hasclientinvoicelinetype" boolean, "defaultclientinvoicegrouptypeid" integer);
-CREATE FUNCTION dbo."usp_getclient_simplelist"("clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "isnotother" boolean DEFAULT NULL, "hasclientassetimport" boolean DEFAULT NULL, "hasservicecontract" boolean DEFAULT NULL, "hasactiveconfirmedservicecontract" boolean DEFAULT NULL, "ismanufacturer" boolean DEFAULT NULL, "ismixedrepatstockcage" boolean DEFAULT NULL, "hasclientinvoicelinetype" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclient_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientname",
-           t."isactive",
-           t."isnotother",
-           t."hasclientassetimport",
-           t."hasservicecontract",
-           t."hasactiveconfirmedservicecontract",
-           t."ismanufacturer",
-           t."ismixedrepatstockcage",
-           t."hasclientinvoicelinetype",
-           t."defaultclientinvoicegrouptypeid"
-    FROM dbo."client" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-      AND (NOT coalesce($2, false) OR t."isactive")
-      AND (NOT coalesce($8, false) OR t."ismixedrepatstockcage")
-    ORDER BY t."clientid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientAsset
 -- ----------------------------------------------------------------------------------------------------

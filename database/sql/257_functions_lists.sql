@@ -102,3 +102,31 @@ RETURNS SETOF dbo."usp_getsalesorder_search_row" LANGUAGE sql STABLE AS $$
       AND (NOT coalesce($6, false) OR s.isseparate) AND (NOT coalesce($7, false) OR s.isnotfullyinvoiced)
     ORDER BY s.salesorderid
 $$;
+
+-- The client drop-downs (Silos/Client_SimpleList: consignment clients of Add Consignment Order, clients of Add Service
+-- Contract, Client Prices ...): each client's flags as its rows stand (not Other, with a service contract, with an
+-- active confirmed one, with invoice line types), since the Silo also narrows a cached list by them; each flag asked
+-- keeps only the clients that have it.
+CREATE TYPE dbo."usp_getclient_simplelist_row" AS ("clientid" integer, "clientname" text, "isactive" boolean, "isnotother" boolean, "hasclientassetimport" boolean, "hasservicecontract" boolean, "hasactiveconfirmedservicecontract" boolean, "ismanufacturer" boolean, "ismixedrepatstockcage" boolean, "hasclientinvoicelinetype" boolean, "defaultclientinvoicegrouptypeid" integer);
+CREATE FUNCTION dbo.usp_GetClient_SimpleList(ClientID integer DEFAULT NULL, IsActive boolean DEFAULT NULL,
+        IsNotOther boolean DEFAULT NULL, HasClientAssetImport boolean DEFAULT NULL, HasServiceContract boolean DEFAULT NULL,
+        HasActiveConfirmedServiceContract boolean DEFAULT NULL, IsManufacturer boolean DEFAULT NULL,
+        IsMixedRepatStockCage boolean DEFAULT NULL, HasClientInvoiceLineType boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT s.* FROM (
+        SELECT t.clientid, t.clientname, t.isactive, NOT t.isother AS isnotother, t.hasclientassetimport,
+               EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.clientid = t.clientid AND c.isactive) AS hasservicecontract,
+               EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.clientid = t.clientid AND c.isactive AND c.isconfirmed)
+                   AS hasactiveconfirmedservicecontract,
+               t.ismanufacturer, t.ismixedrepatstockcage,
+               EXISTS (SELECT 1 FROM dbo.clientinvoicelinetype l WHERE l.clientid = t.clientid AND l.isselected) AS hasclientinvoicelinetype,
+               t.defaultclientinvoicegrouptypeid
+        FROM dbo.client t
+        WHERE ($1 IS NULL OR t.clientid = $1)
+    ) s
+    WHERE (NOT coalesce($2, false) OR s.isactive) AND (NOT coalesce($3, false) OR s.isnotother)
+      AND (NOT coalesce($4, false) OR s.hasclientassetimport) AND (NOT coalesce($5, false) OR s.hasservicecontract)
+      AND (NOT coalesce($6, false) OR s.hasactiveconfirmedservicecontract) AND (NOT coalesce($7, false) OR s.ismanufacturer)
+      AND (NOT coalesce($8, false) OR s.ismixedrepatstockcage) AND (NOT coalesce($9, false) OR s.hasclientinvoicelinetype)
+    ORDER BY s.clientname
+$$;
