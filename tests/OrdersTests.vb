@@ -209,8 +209,8 @@ Public Class OrdersTests
   End Sub
 
   ''' <summary>
-  ''' Confirming a client's active service contract makes it a consignment client: Add Consignment Order lists only
-  ''' clients with an active confirmed contract.
+  ''' A new service contract is pending (ServiceContract.Details confirms only a pending one); confirming a client's
+  ''' active contract makes it a consignment client: Add Consignment Order lists only clients with one.
   ''' </summary>
   <Fact>
   Public Sub ConfirmedServiceContractMakesTheClientAConsignmentClient()
@@ -219,6 +219,7 @@ Public Class OrdersTests
     Scalar(_db, "UPDATE dbo.Client SET IsActive = true WHERE ClientID = @p0", clientId)
     Dim contract = dal.ServiceContract.Save(Nothing, clientId, True, Nothing, Nothing, "Contract " & clientId, Nothing, True, Nothing, True)
     Assert.True(contract.Success, contract.ErrorMessage)
+    Assert.True(dal.ServiceContract.Get(CInt(contract.ReturnValue)).Data.Rows(0).Field(Of Boolean)("IsPending"))
     Assert.True(dal.ServiceContract_Confirm.Execute(CInt(contract.ReturnValue)).Success)
     dal.ExpireAllCache()
 

@@ -8,6 +8,9 @@ CREATE SEQUENCE IF NOT EXISTS dbo.salesorderno_seq;
 SELECT setval('dbo.salesorderno_seq', coalesce((SELECT max(o.salesorderno) FROM dbo.salesorder o), 0) + 1, false);
 ALTER TABLE dbo.salesorder ALTER COLUMN salesorderstatusid SET DEFAULT 1,
     ALTER COLUMN salesorderno SET DEFAULT nextval('dbo.salesorderno_seq');
+-- A new service contract is Pending until it is confirmed (ServiceContract.Details' Confirm).
+ALTER TABLE dbo.servicecontract ALTER COLUMN ispending SET DEFAULT true, ALTER COLUMN servicecontractstatusname SET DEFAULT 'Pending',
+    ALTER COLUMN trafficlightid SET DEFAULT 2;
 
 -- The order's cancelled text is a text (when it was cancelled), as SalesOrder.Details reads it; usp_GetSalesOrder
 -- is the generated one with that column so typed.
