@@ -188,7 +188,8 @@ Public Class OrdersTests
 
   ''' <summary>
   ''' The Consignment Order and Client lists keep what their filters ask: an order by its number, outstanding
-  ''' orders without the cancelled one, owners (a client whose Owner type is ticked) by part of their name.
+  ''' orders without the cancelled one, the order picker's search by number, owners (a client whose Owner type is
+  ''' ticked) by part of their name.
   ''' </summary>
   <Fact>
   Public Sub ListFiltersKeepTheOrdersAndClientsAsked()
@@ -203,7 +204,27 @@ Public Class OrdersTests
     Dim ids = Function(c As Framework.CacheItem, column As String) c.Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(column)).ToArray()
     Assert.Equal({a.SalesOrderID}, ids(dal.SalesOrder_List.Get(DBSearchText:=CStr(a.SalesOrderID + 900000)), "SalesOrderID"))
     Assert.Empty(ids(dal.SalesOrder_List.Get(ConsignmentClientID:=b.ClientID, FilterSalesOrderStatusID:=-2), "SalesOrderID"))
+    Assert.Equal({a.SalesOrderID}, ids(dal.SalesOrder_Search.Get(CStr(a.SalesOrderID + 900000)), "SalesOrderID"))
     Assert.Equal({a.ClientID}, ids(dal.Client_List.Get(DBSearchText:="Filtered ", IsOwner:=True), "ClientID"))
+  End Sub
+
+  ''' <summary>
+  ''' A new service contract is pending (ServiceContract.Details confirms only a pending one); confirming a client's
+  ''' active contract makes it a consignment client: Add Consignment Order lists only clients with one.
+  ''' </summary>
+  <Fact>
+  Public Sub ConfirmedServiceContractMakesTheClientAConsignmentClient()
+    Dim dal = OpenDataLayer(_db)
+    Dim clientId = NewOrder(_db, "Contracted " & Guid.NewGuid().ToString("N")).ClientID
+    Scalar(_db, "UPDATE dbo.Client SET IsActive = true WHERE ClientID = @p0", clientId)
+    Dim contract = dal.ServiceContract.Save(Nothing, clientId, True, Nothing, Nothing, "Contract " & clientId, Nothing, True, Nothing, True)
+    Assert.True(contract.Success, contract.ErrorMessage)
+    Assert.True(dal.ServiceContract.Get(CInt(contract.ReturnValue)).Data.Rows(0).Field(Of Boolean)("IsPending"))
+    Assert.True(dal.ServiceContract_Confirm.Execute(CInt(contract.ReturnValue)).Success)
+    dal.ExpireAllCache()
+
+    Dim consignmentClients = dal.Client_SimpleList.Get(Nothing, True, False, False, False, True, False, False, False, Nothing)
+    Assert.Contains(clientId, consignmentClients.Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("ClientID")))
   End Sub
 
 End Class

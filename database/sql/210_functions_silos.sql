@@ -1371,28 +1371,6 @@ RETURNS SETOF dbo."usp_getclient_simple_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."clientid"
 $$;
 
--- Silos/Client_SimpleList
-CREATE TYPE dbo."usp_getclient_simplelist_row" AS ("clientid" integer, "clientname" text, "isactive" boolean, "isnotother" boolean, "hasclientassetimport" boolean, "hasservicecontract" boolean, "hasactiveconfirmedservicecontract" boolean, "ismanufacturer" boolean, "ismixedrepatstockcage" boolean, "hasclientinvoicelinetype" boolean, "defaultclientinvoicegrouptypeid" integer);
-CREATE FUNCTION dbo."usp_getclient_simplelist"("clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "isnotother" boolean DEFAULT NULL, "hasclientassetimport" boolean DEFAULT NULL, "hasservicecontract" boolean DEFAULT NULL, "hasactiveconfirmedservicecontract" boolean DEFAULT NULL, "ismanufacturer" boolean DEFAULT NULL, "ismixedrepatstockcage" boolean DEFAULT NULL, "hasclientinvoicelinetype" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclient_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientname",
-           t."isactive",
-           t."isnotother",
-           t."hasclientassetimport",
-           t."hasservicecontract",
-           t."hasactiveconfirmedservicecontract",
-           t."ismanufacturer",
-           t."ismixedrepatstockcage",
-           t."hasclientinvoicelinetype",
-           t."defaultclientinvoicegrouptypeid"
-    FROM dbo."client" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-      AND (NOT coalesce($2, false) OR t."isactive")
-      AND (NOT coalesce($8, false) OR t."ismixedrepatstockcage")
-    ORDER BY t."clientid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientAsset
 -- ----------------------------------------------------------------------------------------------------
@@ -5617,31 +5595,6 @@ RETURNS SETOF dbo."usp_getsalesorder_salesorderloadlist_row" LANGUAGE sql STABLE
            t."trafficlightid"
     FROM dbo."salesorder" t
     WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
-    ORDER BY t."salesorderid"
-$$;
-
--- Silos/SalesOrder_Search
-CREATE TYPE dbo."usp_getsalesorder_search_row" AS ("consignmentclientid" integer, "salesorderid" integer, "compositedeliverydate" date, "consignmentclientname" text, "originatorclientname" text, "salesorderno" integer, "salesorderstatusname" text, "salesorderfullname" text, "trafficlightid" integer, "weighbridgeticketname" text, "locationname" text, "isunconfirmed" boolean, "isincoming" boolean, "isseparate" boolean, "isnotfullyinvoiced" boolean);
-CREATE FUNCTION dbo."usp_getsalesorder_search"("dbsearchtext" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "isunconfirmed" boolean DEFAULT NULL, "isincoming" boolean DEFAULT NULL, "isseparate" boolean DEFAULT NULL, "isnotfullyinvoiced" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_search_row" LANGUAGE sql STABLE AS $$
-    SELECT t."consignmentclientid",
-           t."salesorderid",
-           t."compositedeliverydate",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."salesorderno",
-           (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
-           t."salesorderfullname",
-           t."trafficlightid",
-           t."weighbridgeticketname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."isunconfirmed",
-           t."isincoming",
-           t."isseparate",
-           t."isnotfullyinvoiced"
-    FROM dbo."salesorder" t
-    WHERE ($2 IS NULL OR t."consignmentclientid" = $2)
-      AND ($3 IS NULL OR t."salesorderid" = $3)
     ORDER BY t."salesorderid"
 $$;
 

@@ -8,6 +8,9 @@ CREATE SEQUENCE IF NOT EXISTS dbo.salesorderno_seq;
 SELECT setval('dbo.salesorderno_seq', coalesce((SELECT max(o.salesorderno) FROM dbo.salesorder o), 0) + 1, false);
 ALTER TABLE dbo.salesorder ALTER COLUMN salesorderstatusid SET DEFAULT 1,
     ALTER COLUMN salesorderno SET DEFAULT nextval('dbo.salesorderno_seq');
+-- A new service contract is Pending until it is confirmed (ServiceContract.Details' Confirm).
+ALTER TABLE dbo.servicecontract ALTER COLUMN ispending SET DEFAULT true, ALTER COLUMN servicecontractstatusname SET DEFAULT 'Pending',
+    ALTER COLUMN trafficlightid SET DEFAULT 2;
 
 -- The order's cancelled text is a text (when it was cancelled), as SalesOrder.Details reads it; usp_GetSalesOrder
 -- is the generated one with that column so typed.
@@ -220,6 +223,10 @@ RETURNS void LANGUAGE sql AS $$
         servicecontractstatusname = CASE WHEN coalesce($2, false) THEN 'Pending' ELSE 'Confirmed' END,
         trafficlightid = CASE WHEN coalesce($2, false) THEN 2 ELSE 1 END
     WHERE s.servicecontractid = $1;
+    -- the client's consignment orders need an active confirmed contract (Client_SimpleList)
+    UPDATE dbo.client c SET hasactiveconfirmedservicecontract = EXISTS (SELECT 1 FROM dbo.servicecontract x
+        WHERE x.clientid = c.clientid AND x.isconfirmed AND x.isactive)
+    WHERE c.clientid = (SELECT s.clientid FROM dbo.servicecontract s WHERE s.servicecontractid = $1);
 $$;
 
 -- Update Service Contracts / owner: a line's original details and service contract, or its owner.
