@@ -155,3 +155,31 @@ Public Class ForeignAssetTests
   End Sub
 
 End Class
+
+''' <summary>The tabs of an import details screen (valid and invalid rows), as ForeignAssetActionImport.Details uses them.</summary>
+Public Class ImportTabsTests
+
+  ''' <summary>
+  ''' The screen's first refresh selects the invalid tab, whose TabChanged refreshes again and selects it again:
+  ''' selecting the tab shown raises nothing (else the screen loops). Once the invalid rows are discarded the
+  ''' invalid tab is hidden and the valid tab, selected in its place, shows its grid.
+  ''' </summary>
+  <Fact>
+  Public Sub SelectingTheShownTabRaisesNothingAndHidingItShowsTheOther()
+    Dim valid As New RalnoRo.WinForms.Layout.Tabs.Tab With {.Name = "Valid"}, invalid As New RalnoRo.WinForms.Layout.Tabs.Tab With {.Name = "Invalid"}
+    Dim strip As New RalnoRo.WinForms.Layout.Tabs.TabStrip(New List(Of RalnoRo.WinForms.Layout.Tabs.Tab)({valid, invalid}), "Valid")
+    strip.AddTabToTabDock("Valid", New System.Windows.Forms.Panel)
+    strip.AddTabToTabDock("Invalid", New System.Windows.Forms.Panel)
+    Dim changes = 0
+    AddHandler strip.TabChanged, Sub(s, e) changes += 1
+    strip.SelectTab("Invalid")
+    strip.SelectTab("Invalid")
+    Assert.Equal(1, changes)
+
+    invalid.Window.Hide()
+    strip.SelectDefaultTab()
+    Assert.Equal("Valid", strip.SelectedTab)
+    Assert.True(valid.Window.Visible)
+  End Sub
+
+End Class

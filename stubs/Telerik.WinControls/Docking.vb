@@ -381,6 +381,8 @@ Namespace Telerik.WinControls.UI.Docking
             _isActivating = True
             Try
                 MainDocumentStrip.Tabs.SelectedTab = window.Page
+                ' Mono's tab control leaves a page hidden when it was selected in place of a removed one.
+                window.Page.Show()
             Finally
                 _isActivating = False
             End Try

@@ -114,6 +114,8 @@ Namespace Layout.Tabs
 
         Public Sub SelectTab(t As Tab, Optional isRaiseTabChanged As Boolean = True)
             If t?.Window Is Nothing Then Exit Sub
+            ' Selecting the tab already shown changes nothing, so it raises no TabChanged.
+            If TabDock.ActiveWindow Is t.Window Then isRaiseTabChanged = False
             _isSelecting = True
             Try
                 TabDock.ActivateWindow(t.Window)
