@@ -75,4 +75,23 @@ Public Class StockScreensTests
     Assert.Equal(0, dal.AssetPreCheckInItem_List.Get(other).Data.Rows.Count)
   End Sub
 
+  ''' <summary>
+  ''' Stock Analysis: the refresh job counts the in-stock assets of a cage; its percentages are fractions (the grid's
+  ''' p2 format shows 1 as 100.00 %), and its unticked filters (contains assets, mixed status only, 100% approved) keep every cage.
+  ''' </summary>
+  <Fact>
+  Public Sub StockAnalysisCountsTheCagesAssetsInFractions()
+    Dim dal = OpenDal(_db)
+    Dim locationId = CInt(RunSql(_db, "INSERT INTO dbo.Location (LocationName) VALUES ('Store ' || @p0) RETURNING LocationID", Guid.NewGuid().ToString("N").Substring(0, 6)))
+    Dim cage = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, IsActive) VALUES (3, @p0, true) RETURNING StockLocationID", locationId))
+    RunSql(_db, "INSERT INTO dbo.Asset (AssetSerialNo, IsInStock, StockCageStockLocationID) VALUES ('SA-' || @p0, true, @p0)", cage)
+    Assert.True(dal.CalcStockLocation_StockAnalysisRefresh.Execute().Success)
+
+    Dim list = dal.CalcStockLocation_StockAnalysis.Get(LocationID:=locationId)
+    Assert.True(list.Success, list.ExtendedErrorMessage)
+    Dim row = list.Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(1, row.Field(Of Integer)(Silos.CalcStockLocation_StockAnalysis.Fields.ASSETCOUNT))
+    Assert.Equal(1D, Convert.ToDecimal(row(Silos.CalcStockLocation_StockAnalysis.Fields.OTHERSTATUSPERCENT)))
+  End Sub
+
 End Class

@@ -92,8 +92,8 @@ BEGIN
            a.clientid, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = a.clientid),
            a.typeid, (SELECT t.AssetTypeName FROM dbo.AssetType t WHERE t.AssetTypeID = a.typeid),
            (SELECT x.AssetStatusName FROM dbo.AssetStatus x WHERE x.AssetStatusID = a.statusid),
-           a.assets, true, round(100.0 * a.destruction / a.assets, 1), round(100.0 * a.dispatch / a.assets, 1),
-           round(100.0 * (a.assets - a.destruction - a.dispatch) / a.assets, 1), round(100.0 * a.processed / a.assets, 1),
+           a.assets, true, round(1.0 * a.destruction / a.assets, 3), round(1.0 * a.dispatch / a.assets, 3),
+           round(1.0 * (a.assets - a.destruction - a.dispatch) / a.assets, 3), round(1.0 * a.processed / a.assets, 3),
            a.destruction = a.assets, a.dispatch = a.assets, a.statuses > 1, s.StockLocationTypeID = 3, s.StockLocationTypeID = 7,
            a.lastprocessed, o.StocktakeID, o.StocktakeRef, o.StocktakeID IS NOT NULL, o.StocktakeID IS NULL
     FROM dbo.StockLocation s
@@ -117,10 +117,10 @@ CREATE FUNCTION dbo.usp_GetCalcStockLocation_StockAnalysis(ConsignmentClientID i
         HasAsset boolean DEFAULT NULL)
 RETURNS SETOF dbo.CalcStockLocation LANGUAGE sql STABLE AS $$
     SELECT t.* FROM dbo.CalcStockLocation t
-    WHERE ($1 IS NULL OR t.ConsignmentClientID = $1) AND ($2 IS NULL OR t.HasMixedStatus = $2) AND ($3 IS NULL OR t.LocationID = $3)
+    WHERE ($1 IS NULL OR t.ConsignmentClientID = $1) AND (NOT coalesce($2, false) OR t.HasMixedStatus) AND ($3 IS NULL OR t.LocationID = $3)
       AND ($4 IS NULL OR t.ParentStockLocationStockLocationID = $4) AND ($5 IS NULL OR t.StockLocationName ILIKE '%' || $5 || '%')
-      AND ($6 IS NULL OR t.AssetTypeID = $6) AND ($7 IS NULL OR t.IsAllDestructionApproved = $7)
-      AND ($8 IS NULL OR t.IsAllDispatchApproved = $8) AND ($9 IS NULL OR t.HasAsset = $9)
+      AND ($6 IS NULL OR t.AssetTypeID = $6) AND (NOT coalesce($7, false) OR t.IsAllDestructionApproved)
+      AND (NOT coalesce($8, false) OR t.IsAllDispatchApproved) AND (NOT coalesce($9, false) OR t.HasAsset)
     ORDER BY t.StockLocationName
 $$;
 
