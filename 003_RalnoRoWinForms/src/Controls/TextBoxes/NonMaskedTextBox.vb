@@ -245,14 +245,16 @@ Namespace Controls.TextBoxes
         ''' <summary>
         ''' Only for multi-line, and only when the control plus its padding does not fit in the
         ''' parent. Example: parent height 200, parent vertical padding 10, own vertical padding 9
-        ''' gives a height of 181. If the result is not positive, nothing changes.
+        ''' gives a height of 181. If the result is not positive, nothing changes. The height is the
+        ''' control's own: its docked editor box takes it (set on the box, the dock set it back and
+        ''' the two resized each other without end under Mono).
         ''' </summary>
         Friend Sub EditBox_Resized(ByVal sender As Object, ByVal e As System.EventArgs) Handles TelerikEditBox.Resize
             If Me.IsMultiLine Then
                 If Me.Parent IsNot Nothing Then
                     If Not Me.Height + Me.Padding.Vertical < (Me.Parent.Height - Me.Parent.Padding.Vertical) Then
                         If (Me.Parent.Height - (Me.Parent.Padding.Vertical + Me.Padding.Vertical)) > 0 Then
-                            Me.Height = (Me.Parent.Height - (Me.Parent.Padding.Vertical + Me.Padding.Vertical))
+                            DirectCast(Me, Control).Height = (Me.Parent.Height - (Me.Parent.Padding.Vertical + Me.Padding.Vertical))
                         End If
                     End If
                 End If
