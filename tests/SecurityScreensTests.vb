@@ -222,30 +222,39 @@ Public Class SecurityScreensTests
     Dim first = SecurityHelper.VerifyLogin(name, password, "test-device", url)
     Assert.True(first.Success AndAlso first.IsTwoFactorAccessCodeRequired, first.ErrorMessage)
 
-    ' Emailed access code (type 1): a wrong code is refused, the issued one logs in.
-    Assert.False(SecurityHelper.TwoFactorAccessCodeRequest(id, url).IsCriticalError)
-    Dim code = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TWOFACTORACCESSCODE)
-    Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url, 1, If(code = "123456", "654321", "123456")).Success)
-    Dim byEmail = SecurityHelper.VerifyLogin(name, password, "test-device", url, 1, code)
-    Assert.True(byEmail.Success AndAlso Not byEmail.IsTwoFactorAccessCodeRequired, byEmail.ErrorMessage)
+    ' Emailed access code (type 1): the code arrives in the SMTP sink that remote server 1 points at; a
+    ' wrong code is refused, the mailed one logs in. Reset Password mails the temporary password too.
+    Using sink As New HostsFixture()
+      Using conn As New Microsoft.Data.SqlClient.SqlConnection($"Data Source=127.0.0.1,{_db.Port};Initial Catalog={DatabaseFixture.Database};User ID={DatabaseFixture.UserName};Password={DatabaseFixture.Password};Encrypt=False"),
+            cmd As New Microsoft.Data.SqlClient.SqlCommand($"UPDATE dbo.RemoteServer SET ServerName = '127.0.0.1', Port = {sink.SmtpPort} WHERE RemoteServerID = 1", conn)
+        conn.Open()
+        cmd.ExecuteNonQuery()
+      End Using
+      Dim mailed = Function(pattern As String) Text.RegularExpressions.Regex.Match(sink.Messages().Last(Function(m) m.Contains(name & "@localhost")), pattern).Groups(1).Value
+      Assert.False(SecurityHelper.TwoFactorAccessCodeRequest(id, url).IsCriticalError)
+      Dim code = mailed("access code: (\d{6})")
+      Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url, 1, If(code = "123456", "654321", "123456")).Success)
+      Dim byEmail = SecurityHelper.VerifyLogin(name, password, "test-device", url, 1, code)
+      Assert.True(byEmail.Success AndAlso Not byEmail.IsTwoFactorAccessCodeRequired, byEmail.ErrorMessage)
 
-    ' Authenticator app (type 2): the code of the set-up secret now logs in, one of another time does not.
-    Assert.False(SecurityHelper.TwoFactorAuthenticatorRequest(id, url).IsCriticalError)
-    Dim secret = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TWOFACTORSECRETKEY)
-    Dim timeStep = CLng(Math.Floor((Date.UtcNow - New Date(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)).TotalSeconds / 30))
-    Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url, 2, Totp(secret, timeStep - 100)).Success)
-    Assert.True(SecurityHelper.VerifyLogin(name, password, "test-device", url, 2, Totp(secret, timeStep)).Success)
+      ' Authenticator app (type 2): the code of the set-up secret now logs in, one of another time does not.
+      Assert.False(SecurityHelper.TwoFactorAuthenticatorRequest(id, url).IsCriticalError)
+      Dim secret = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TWOFACTORSECRETKEY)
+      Dim timeStep = CLng(Math.Floor((Date.UtcNow - New Date(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)).TotalSeconds / 30))
+      Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url, 2, Totp(secret, timeStep - 100)).Success)
+      Assert.True(SecurityHelper.VerifyLogin(name, password, "test-device", url, 2, Totp(secret, timeStep)).Success)
 
-    ' Reset Password: a new temporary password logs in, the old one no longer does.
-    Assert.False(SecurityHelper.PasswordReset(name, url).IsCriticalError)
-    Dim reset = userValue(GALROREN.Common.DAL.Silos.DBUser.Fields.TEMPORARYPASSWORD)
-    Assert.NotEqual(password, reset)
-    Assert.True(SecurityHelper.VerifyLogin(name, reset, "test-device", url).Success)
-    Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url).Success)
+      ' Reset Password: a new temporary password logs in, the old one no longer does.
+      Assert.False(SecurityHelper.PasswordReset(name, url).IsCriticalError)
+      Dim reset = mailed("Temporary password: (\S+)")
+      Assert.NotEqual(password, reset)
+      Assert.True(SecurityHelper.VerifyLogin(name, reset, "test-device", url).Success)
+      Assert.False(SecurityHelper.VerifyLogin(name, password, "test-device", url).Success)
 
-    ' Tools > Change Password: the temporary password is replaced by the user's own.
-    Assert.False(SecurityHelper.ChangeUserPassword($"GALROREN_{name}", reset, "Own#Pass-2024").IsCriticalError)
-    Assert.True(SecurityHelper.VerifyLogin(name, "Own#Pass-2024", "test-device", url).Success)
+      ' Tools > Change Password: the temporary password is replaced by the user's own.
+      Assert.False(SecurityHelper.ChangeUserPassword($"GALROREN_{name}", reset, "Own#Pass-2024").IsCriticalError)
+      Assert.True(SecurityHelper.VerifyLogin(name, "Own#Pass-2024", "test-device", url).Success)
+    End Using
   End Sub
 
   ''' <summary>The six digits an authenticator app shows for the secret at a 30-second step (RFC 6238).</summary>

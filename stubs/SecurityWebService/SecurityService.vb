@@ -1,10 +1,12 @@
 ' Stand-in for the security web service: the answers to each call SecurityHelper (002) makes. Logins are
 ' checked by opening a PostgreSQL connection as the user's own login role with the password given; the
 ' user's row, two-factor state and passwords go through the database's own usp_Permissions_* functions.
-' Anything the real service would email (access codes, temporary passwords) is written to standard output.
+' Access codes and temporary passwords are emailed to the user through the database's main email server
+' (RemoteServer 1, as EmailHelper sends) and written to standard output too.
 
 Imports System.IO
 Imports System.Net
+Imports System.Net.Mail
 Imports System.Security.Cryptography
 Imports System.Text
 Imports Newtonsoft.Json
@@ -164,7 +166,7 @@ Namespace Global.SecurityWebServiceStandIn
             Return New JObject()
         End Function
 
-        ''' <summary>A new email access code for the user (the real service emails it; this one prints it).</summary>
+        ''' <summary>A new email access code for the user, emailed (and printed).</summary>
         Private Function TwoFactorAccessCodeRequest(model As JObject) As Object
             Dim dbUserID As Integer? = Int(model, "DBUserID")
             Using conn As NpgsqlConnection = OpenService()
@@ -172,6 +174,7 @@ Namespace Global.SecurityWebServiceStandIn
                         P("dbuserid", NpgsqlDbType.Integer, dbUserID))
                 Dim user As DataRow = UserRow(conn, dbUserID)
                 Console.WriteLine($"Access code for {user.Field(Of String)("username")} <{user.Field(Of String)("emailaddress")}>: {user.Field(Of String)("twofactoraccesscode")}")
+                Mail(conn, user, "Your access code", $"Your access code: {user.Field(Of String)("twofactoraccesscode")}")
             End Using
             Return New JObject()
         End Function
@@ -186,7 +189,7 @@ Namespace Global.SecurityWebServiceStandIn
             Return New JObject()
         End Function
 
-        ''' <summary>PasswordResetModel in: the user gets a temporary password (printed here instead of emailed).</summary>
+        ''' <summary>PasswordResetModel in: the user gets a temporary password, emailed (and printed).</summary>
         Private Function PasswordReset(model As JObject) As Object
             Dim userName As String = Text(model, "UserName")
             If String.IsNullOrWhiteSpace(userName) Then Throw New ServiceError("Please enter your username")
@@ -199,6 +202,7 @@ Namespace Global.SecurityWebServiceStandIn
                         P("dbuserid", NpgsqlDbType.Integer, dbUserID))
                 Dim user As DataRow = UserRow(conn, dbUserID)
                 Console.WriteLine($"Temporary password for {user.Field(Of String)("username")} <{user.Field(Of String)("emailaddress")}>: {user.Field(Of String)("temporarypassword")}")
+                Mail(conn, user, "Your temporary password", $"Username: {user.Field(Of String)("compositeusername")}{vbCrLf}Temporary password: {user.Field(Of String)("temporarypassword")}{vbCrLf}You will be asked to change it when you log in.")
             End Using
             Return New JObject()
         End Function
@@ -306,6 +310,21 @@ Namespace Global.SecurityWebServiceStandIn
                                            P("dbuserid", NpgsqlDbType.Integer, dbUserID))
             Return If(users.Rows.Count = 1, users.Rows(0), Nothing)
         End Function
+
+        ''' <summary>Emails the user through remote server 1 (MainEmail), the server EmailHelper sends from.</summary>
+        Private Shared Sub Mail(conn As NpgsqlConnection, user As DataRow, subject As String, body As String)
+            Dim servers As DataTable = Query(conn, "SELECT * FROM dbo.usp_system_getremoteserver(remoteserverid => 1, servertypeid => NULL)")
+            If servers.Rows.Count <> 1 Then Throw New ServiceError("The database has no email server", 500)
+            Dim server As DataRow = servers.Rows(0)
+            Using message As New MailMessage(New MailAddress(If(server.Field(Of String)("username"), server.Field(Of String)("adminname")), server.Field(Of String)("displayname")),
+                                             New MailAddress(user.Field(Of String)("emailaddress"), user.Field(Of String)("displayname"))) With {.Subject = subject, .Body = body}
+                Using client As New SmtpClient(server.Field(Of String)("servername"), If(server.Field(Of Integer?)("port"), 25))
+                    client.EnableSsl = server.Field(Of Boolean?)("issecure").GetValueOrDefault
+                    If Not String.IsNullOrEmpty(server.Field(Of String)("loginpassword")) Then client.Credentials = New NetworkCredential(server.Field(Of String)("username"), server.Field(Of String)("loginpassword"))
+                    client.Send(message)
+                End Using
+            End Using
+        End Sub
 
         Private Function OpenService() As NpgsqlConnection
             Dim conn As New NpgsqlConnection(_settings.ConnectionString(_settings.ServiceUser, _settings.ServicePassword))
