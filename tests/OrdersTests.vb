@@ -210,10 +210,11 @@ Public Class OrdersTests
 
   ''' <summary>
   ''' A new service contract is pending (ServiceContract.Details confirms only a pending one); confirming a client's
-  ''' active contract makes it a consignment client: Add Consignment Order lists only clients with one.
+  ''' active contract makes it a consignment client: Add Consignment Order lists only clients with one, and offers
+  ''' the Incoming order type and the Separate invoice requirement.
   ''' </summary>
   <Fact>
-  Public Sub ConfirmedServiceContractMakesTheClientAConsignmentClient()
+  Public Sub AddConsignmentOrderOffersAConfirmedClientAndTheUserOptions()
     Dim dal = OpenDataLayer(_db)
     Dim clientId = NewOrder(_db, "Contracted " & Guid.NewGuid().ToString("N")).ClientID
     Scalar(_db, "UPDATE dbo.Client SET IsActive = true WHERE ClientID = @p0", clientId)
@@ -225,6 +226,8 @@ Public Class OrdersTests
 
     Dim consignmentClients = dal.Client_SimpleList.Get(Nothing, True, False, False, False, True, False, False, False, Nothing)
     Assert.Contains(clientId, consignmentClients.Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("ClientID")))
+    Assert.Contains(1, dal.SalesOrderType.Get(Nothing, True).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("SalesOrderTypeID")))
+    Assert.Contains(3, dal.ClientInvoiceGroupType.Get(Nothing, True).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("ClientInvoiceGroupTypeID")))
   End Sub
 
 End Class

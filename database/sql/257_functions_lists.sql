@@ -130,3 +130,10 @@ RETURNS SETOF dbo."usp_getclient_simplelist_row" LANGUAGE sql STABLE AS $$
       AND (NOT coalesce($8, false) OR s.ismixedrepatstockcage) AND (NOT coalesce($9, false) OR s.hasclientinvoicelinetype)
     ORDER BY s.clientname
 $$;
+
+-- The choices Add Consignment Order offers (SalesOrderType and ClientInvoiceGroupType with IsUserOption): every order
+-- type, incoming (1) or a transfer, and the invoice requirements an order can have (General Invoicing, Invoice Group,
+-- Separate); Manual (4) is the manual statements'.
+UPDATE dbo.salesordertype SET isuseroption = true, isincoming = salesordertypeid = 1, istransfer = salesordertypeid <> 1,
+    isrepatriationtransfer = salesordertypeid = 4;
+UPDATE dbo.clientinvoicegrouptype SET isuseroption = clientinvoicegrouptypeid IN (1, 2, 3), isinvoicegroup = clientinvoicegrouptypeid = 2;
