@@ -230,4 +230,21 @@ Public Class OrdersTests
     Assert.Contains(3, dal.ClientInvoiceGroupType.Get(Nothing, True).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("ClientInvoiceGroupTypeID")))
   End Sub
 
+  ''' <summary>Client.Details shows the client's main address (Address.Editor) and its key contact (Contact.Editor).</summary>
+  <Fact>
+  Public Sub ClientShowsItsMainAddressAndKeyContact()
+    Dim dal = OpenDataLayer(_db)
+    Dim clientId = NewOrder(_db, "Addressed " & Guid.NewGuid().ToString("N")).ClientID
+    Dim address = dal.Address.Save("2 Low Road", Nothing, Nothing, Nothing, Nothing, "LS2 2BB", "Leeds")
+    Assert.True(address.Success, address.ErrorMessage)
+    Scalar(_db, "UPDATE dbo.Client SET MainAddressID = @p0 WHERE ClientID = @p1", CInt(address.ReturnValue), clientId)
+    Scalar(_db, "INSERT INTO dbo.Contact (ClientID, FirstName, LastName, EmailAddress, IsKeyContact) VALUES (@p0, 'Kay', 'Contact', 'kay@client.test', true)", clientId)
+    dal.ExpireAllCache()
+
+    Dim shown = dal.Client.Get(clientId).Data.Rows(0)
+    Assert.Equal("2 Low Road", shown.Field(Of String)("Address1"))
+    Assert.Equal("Leeds", shown.Field(Of String)("Town"))
+    Assert.Equal("Kay Contact", shown.Field(Of String)("KeyContactName"))
+  End Sub
+
 End Class

@@ -137,3 +137,57 @@ $$;
 UPDATE dbo.salesordertype SET isuseroption = true, isincoming = salesordertypeid = 1, istransfer = salesordertypeid <> 1,
     isrepatriationtransfer = salesordertypeid = 4;
 UPDATE dbo.clientinvoicegrouptype SET isuseroption = clientinvoicegrouptypeid IN (1, 2, 3), isinvoicegroup = clientinvoicegrouptypeid = 2;
+
+-- Client.Details (Silos/Client): its main address and key contact from their own rows (Address.Editor, Contact.Editor),
+-- the rest as the generated one.
+CREATE TYPE dbo."usp_getclient_row" AS ("clientid" integer, "clientname" text, "contactcount" integer, "isactive" boolean, "keycontactemail" text, "keycontactname" text, "keycontactphone" text, "mainaddressid" integer, "town" text, "address1" text, "address2" text, "address3" text, "county" text, "postcode" text, "clientref" text, "clientassetmodelcount" integer, "isforeignassetcheckinphotoreq" boolean, "clienttext" text, "clientassettypecount" integer, "hasclientassetimport_torvino" boolean, "hasnoclientassetimport_torvino" boolean, "istorvino" boolean, "clientbadgelabelcount" integer, "foreignassetmodelgroupcount" integer, "clientinvoicelinetypecount" integer, "accountmanageruid" integer, "creditdays" integer, "invoicefootertext" text, "invoicefrequencyid" integer, "statementapprovalfinallimitdays" integer, "statementapprovalwarningdays" integer, "clientinvoicegroupcount" integer, "isinvoicebyinvoicetype" boolean, "hasactiveconfirmedservicecontract" boolean, "isnotowner" boolean, "repatassetmodelgroupcount" integer, "ismixedrepatstockcage" boolean, "hasservicecontract" boolean, "ismanufacturer" boolean, "isunknown" boolean, "isnotownerorinstaller" boolean, "trackingcodeprefix" text, "isporefreq" boolean, "defaultclientinvoicegrouptypeid" integer);
+CREATE FUNCTION dbo."usp_getclient"("clientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientid",
+           t."clientname",
+           (SELECT count(*)::int FROM dbo."contact" x WHERE x."clientid" = t."clientid"),
+           t."isactive",
+           (SELECT k.emailaddress FROM dbo.contact k WHERE k.clientid = t.clientid AND k.iskeycontact ORDER BY k.contactid LIMIT 1),
+           (SELECT concat_ws(' ', k.firstname, k.lastname) FROM dbo.contact k WHERE k.clientid = t.clientid AND k.iskeycontact ORDER BY k.contactid LIMIT 1),
+           t."keycontactphone",
+           t."mainaddressid",
+           (SELECT a.town FROM dbo.address a WHERE a.addressid = t.mainaddressid),
+           (SELECT a.address1 FROM dbo.address a WHERE a.addressid = t.mainaddressid),
+           (SELECT a.address2 FROM dbo.address a WHERE a.addressid = t.mainaddressid),
+           (SELECT a.address3 FROM dbo.address a WHERE a.addressid = t.mainaddressid),
+           (SELECT a.county FROM dbo.address a WHERE a.addressid = t.mainaddressid),
+           (SELECT a.postcode FROM dbo.address a WHERE a.addressid = t.mainaddressid),
+           t."clientref",
+           (SELECT count(*)::int FROM dbo."clientassetmodel" x WHERE x."clientid" = t."clientid"),
+           t."isforeignassetcheckinphotoreq",
+           t."clienttext",
+           (SELECT count(*)::int FROM dbo."clientassettype" x WHERE x."clientid" = t."clientid"),
+           t."hasclientassetimport_torvino",
+           t."hasnoclientassetimport_torvino",
+           t."istorvino",
+           (SELECT count(*)::int FROM dbo."clientbadgelabel" x WHERE x."clientid" = t."clientid"),
+           t."foreignassetmodelgroupcount",
+           (SELECT count(*)::int FROM dbo."clientinvoicelinetype" x WHERE x."clientid" = t."clientid"),
+           t."accountmanageruid",
+           t."creditdays",
+           t."invoicefootertext",
+           t."invoicefrequencyid",
+           t."statementapprovalfinallimitdays",
+           t."statementapprovalwarningdays",
+           (SELECT count(*)::int FROM dbo."clientinvoicegroup" x WHERE x."clientid" = t."clientid"),
+           t."isinvoicebyinvoicetype",
+           t."hasactiveconfirmedservicecontract",
+           t."isnotowner",
+           t."repatassetmodelgroupcount",
+           t."ismixedrepatstockcage",
+           t."hasservicecontract",
+           t."ismanufacturer",
+           t."isunknown",
+           t."isnotownerorinstaller",
+           t."trackingcodeprefix",
+           t."isporefreq",
+           t."defaultclientinvoicegrouptypeid"
+    FROM dbo."client" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+    ORDER BY t."clientid"
+$$;
