@@ -54,14 +54,17 @@ RETURNS SETOF dbo."usp_getsalesorder_list_row" LANGUAGE sql STABLE AS $$
     ORDER BY t.salesorderid
 $$;
 
--- Each ticked flag keeps only the clients that have it; DBSearchText is part of the client's name or reference.
+-- Each ticked flag keeps only the clients that have it; DBSearchText is part of the client's name or reference; the key
+-- contact is the client's contact so marked.
 CREATE TYPE dbo."usp_getclient_list_row" AS ("clientid" integer, "clientname" text, "clienttypeid" integer, "isactive" boolean, "keycontactname" text, "isinstaller" boolean, "isowner" boolean, "clientref" text, "hasactiveconfirmedservicecontract" boolean, "ismanufacturer" boolean, "isother" boolean, "trafficlightid" integer);
 CREATE FUNCTION dbo.usp_GetClient_List(ClientTypeID integer DEFAULT NULL, IsActive boolean DEFAULT NULL,
         DBSearchText text DEFAULT NULL, IsInstaller boolean DEFAULT NULL, IsOwner boolean DEFAULT NULL,
         HasActiveConfirmedServiceContract boolean DEFAULT NULL, IsManufacturer boolean DEFAULT NULL,
         IsOther boolean DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclient_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t.clientid, t.clientname, t.clienttypeid, t.isactive, t.keycontactname, t.isinstaller, t.isowner, t.clientref,
+    SELECT t.clientid, t.clientname, t.clienttypeid, t.isactive,
+           (SELECT concat_ws(' ', k.firstname, k.lastname) FROM dbo.contact k WHERE k.clientid = t.clientid AND k.iskeycontact
+            ORDER BY k.contactid LIMIT 1), t.isinstaller, t.isowner, t.clientref,
            s.hascontract, t.ismanufacturer, t.isother, t.trafficlightid
     FROM dbo.client t
     CROSS JOIN LATERAL (SELECT EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.clientid = t.clientid
