@@ -75,7 +75,7 @@ Public Class DesktopTests
   <Fact>
   Public Sub Printed_stock_cage_label_holds_the_cage_name_and_client()
     _db.NewDataLayer()
-    Dim client = "Label Client " & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim client = "Label Client " & New Random().Next(100000, 999999).ToString()
     Dim clientID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", client))
     Dim cageID = CInt(Scalar("INSERT INTO dbo.StockLocation (StockLocationTypeID, ConsignmentClientID, IsActive) VALUES (3, @p0, true) RETURNING StockLocationID", clientID))
     Dim outFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")

@@ -80,7 +80,14 @@ Public Class CameraHelper
                 For Each proc As Process In processArray
                     ' Matching is by substring, so any process whose name contains appName keeps
                     ' the loop polling once per second.
-                    If proc.ProcessName.Contains(appName) Then
+                    Dim procName As String
+                    Try
+                        procName = proc.ProcessName
+                    Catch ex As InvalidOperationException
+                        ' the process ended after it was listed
+                        Continue For
+                    End Try
+                    If procName.Contains(appName) Then
                         camIsRunning = True
                         Exit For
                     End If
