@@ -73,4 +73,34 @@ Public Class InvoicingTests
     Assert.Equal(0L, CLng(OrdersData.Scalar(_db, "SELECT count(*) FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID)))
   End Sub
 
+  ''' <summary>Client Prices: a price typed at the Price At Date is saved from that date (the row's FromDate) and shown there.</summary>
+  <Fact>
+  Public Sub PriceTypedInTheClientPricesListShowsAtItsPriceDate()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Price list client")
+    Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
+    Dim priceDate = Date.Today.AddDays(-3)
+    Dim row = dal.ClientPrice_List.Get(ClientID:=order.ClientID, FromDate:=priceDate).Data.Rows(0)
+    Assert.True(dal.ClientPriceItem.Save(9.5D, priceId, Nothing, row.Field(Of Date?)(Silos.ClientPrice_List.Fields.FROMDATE), Nothing, order.ClientID, 38, Nothing).Success)
+
+    dal.ExpireAllCache()
+    row = dal.ClientPrice_List.Get(ClientID:=order.ClientID, FromDate:=priceDate).Data.Rows(0)
+    Assert.Equal(9.5D, row.Field(Of Decimal?)(Silos.ClientPrice_List.Fields.CLIENTPRICE))
+    Assert.Equal(priceDate, row.Field(Of Date)(Silos.ClientPrice_List.Fields.CURRENTFROMDATE))
+  End Sub
+
+  ''' <summary>An asset checked in on an order counts as Checked In in Work In Progress and in Operative Activity.</summary>
+  <Fact>
+  Public Sub CheckedInAssetCountsInWorkInProgressAndOperativeActivity()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Activity client")
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:="ACT-" & order.SalesOrderID, AssetTypeID:=1).Success)
+
+    Dim wip = dal.AssetStatus_CurrentList.Get(ConsignmentClientID:=order.ClientID).Data.AsEnumerable()
+    Assert.Equal(1, wip.Where(Function(r) r.Field(Of Integer)("AssetStatusID") = 9).Sum(Function(r) r.Field(Of Integer)("TotalCount")))
+    Dim activity = dal.SalesOrderLine_OperativeSummarySubTotalList.Get(ConsignmentClientID:=order.ClientID).Data.Rows(0)
+    Assert.Equal(1, activity.Field(Of Integer?)("AssetCheckedInCount"))
+    Assert.Equal("Activity client", activity.Field(Of String)("ConsignmentClientName"))
+  End Sub
+
 End Class

@@ -2,8 +2,8 @@
 -- that brings an asset into the warehouse, written by hand because it touches two tables. The asset is
 -- the one given (AssetID), else the asset of that serial number, else a new one; the consignment order's
 -- line for it is created (SalesOrderLineID NULL/0, returned through the InputOutput parameter) or updated.
--- The line records what was checked in and where (delivery pallet, stock cage and layer names), the
--- asset takes the order's consignment client. 210_functions_silos.sql leaves this procedure to this file.
+-- The line records who checked in (ProcessedByUID), what and where (delivery pallet, stock cage and layer names), the
+-- asset takes the order's consignment client and, from an order's pending statuses, Checked In. 210_functions_silos.sql leaves this procedure to this file.
 
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CheckIn(AssetID integer DEFAULT NULL, SalesOrderID integer DEFAULT NULL,
         AssetModelID integer DEFAULT NULL, AssetSerialNo text DEFAULT NULL, AssetTypeID integer DEFAULT NULL,
@@ -57,10 +57,13 @@ BEGIN
         BadgeClientID = $10, LabelClientID = $11, NoOfCaps = $12, DeliveryPalletStockLocationID = $14,
         StockCageStockLocationName = $15, StockLayerStockLocationName = $16, FileRefID = $17,
         IsCheckInPhotoReq = coalesce($18, false), ServiceContractID = $19, AssetCheckInID = $20, DuplicateText = $22,
-        CheckedInDate = coalesce(l.CheckedInDate, current_date), ConsignmentClientID = coalesce(v_clientid, l.ConsignmentClientID)
+        CheckedInDate = coalesce(l.CheckedInDate, current_date), ProcessedByUID = coalesce(l.ProcessedByUID, dbo.fn_CurrentDBUserID()),
+        ConsignmentClientID = coalesce(v_clientid, l.ConsignmentClientID)
     WHERE l.SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The consignment order line % does not exist', usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;
     END IF;
-    UPDATE dbo.Asset AS a SET SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID WHERE a.AssetID = v_assetid;
+    UPDATE dbo.Asset AS a SET SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID,
+        AssetStatusID = CASE WHEN a.AssetStatusID IS NULL OR a.AssetStatusID IN (1, 2, 3, 4, 5, 28) THEN 9 ELSE a.AssetStatusID END
+    WHERE a.AssetID = v_assetid;
 END $$;

@@ -442,3 +442,34 @@ BEGIN
     UPDATE dbo.clientpriceitem i SET todate = $4 - 1, iscurrent = ($4 > current_date) WHERE i.clientpriceitemid = ANY (v_ids);
     ClientPriceItemCount := cardinality(v_ids);
 END $$;
+
+-- Silos/ClientPrice_List (Client Prices): each client price with its item current at the Price At Date
+-- (FromDate), whose price the grid shows and edits; a price typed in is saved from that date (FROMDATE).
+CREATE TYPE dbo."usp_getclientprice_list_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientpriceid" integer, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "smartmetergroupid" integer, "smartmetergroupname" text, "iscostplus" boolean, "isnotcostplus" boolean, "clientprice" numeric, "clientpriceitemid" integer, "currentfromdate" date, "fromdate" date, "hasclientpriceitem" boolean, "hasnoclientpriceitem" boolean, "markuppercent" numeric, "trafficlightid" integer, "invoicepricebasisname" text, "hasclientprice" boolean, "lastupdatedtext" text, "clientpriceref" text);
+CREATE FUNCTION dbo.usp_GetClientPrice_List(assetmodelid integer DEFAULT NULL, assettypeid integer DEFAULT NULL,
+        clientid integer DEFAULT NULL, hazardgroupid integer DEFAULT NULL, invoicelinetypeid integer DEFAULT NULL,
+        smartmetergroupid integer DEFAULT NULL, fromdate date DEFAULT NULL, hasclientpriceitem boolean DEFAULT NULL,
+        hasnoclientpriceitem boolean DEFAULT NULL)
+RETURNS SETOF dbo.usp_getclientprice_list_row LANGUAGE sql STABLE AS $$
+    SELECT t.assetmodelid, (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.assetmodelid),
+           t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
+           t.clientid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.clientid), t.clientpriceid,
+           t.hazardgroupid, (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = t.hazardgroupid),
+           t.invoicelinetypeid, (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid),
+           t.smartmetergroupid, (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = t.smartmetergroupid),
+           t.iscostplus, t.isnotcostplus, i.clientprice, i.clientpriceitemid, i.fromdate, coalesce($7, current_date),
+           i.clientpriceitemid IS NOT NULL, i.clientpriceitemid IS NULL, i.markuppercent,
+           CASE WHEN i.clientprice IS NULL THEN 3 ELSE 1 END, t.invoicepricebasisname, i.clientprice IS NOT NULL,
+           t.lastupdatedtext, t.clientpriceref
+    FROM dbo.clientprice t
+    LEFT JOIN LATERAL (SELECT c.clientpriceitemid, c.clientprice, c.fromdate, c.markuppercent FROM dbo.clientpriceitem c
+        WHERE c.clientpriceid = t.clientpriceid AND c.fromdate <= coalesce($7, current_date)
+          AND (c.todate IS NULL OR c.todate >= coalesce($7, current_date))
+        ORDER BY c.fromdate DESC, c.clientpriceitemid DESC LIMIT 1) i ON true
+    WHERE ($1 IS NULL OR t.assetmodelid = $1) AND ($2 IS NULL OR t.assettypeid = $2) AND ($3 IS NULL OR t.clientid = $3)
+      AND ($4 IS NULL OR t.hazardgroupid = $4) AND ($5 IS NULL OR t.invoicelinetypeid = $5)
+      AND ($6 IS NULL OR t.smartmetergroupid = $6)
+      AND (NOT coalesce($8, false) OR i.clientpriceitemid IS NOT NULL)
+      AND (NOT coalesce($9, false) OR i.clientpriceitemid IS NULL)
+    ORDER BY t.clientpriceid
+$$;

@@ -91,3 +91,68 @@ $$;
 
 -- The period of the last asset event report, which ExportAssetEvent reads before any report ran.
 UPDATE dbo.Config SET AssetEventToDateTime = coalesce(AssetEventToDateTime, date_trunc('day', localtimestamp));
+
+-- Silos/SalesOrderLine_OperativeSummaryTotalList and SubTotalList (Operative Activity): per day and operative
+-- (the user who checked the line in), and in the sub-totals per client, asset type, model and service
+-- contract too, the consignment lines checked in and what was done to them: caps, check-in photos, tests and
+-- steps complete, passes and fails, picks, destruction.
+CREATE FUNCTION dbo.OperativeSummary_Lines(datefrom date, dateto date, assetmodelid integer, assettypeid integer,
+        consignmentclientid integer, processedbyuid integer, servicecontractid integer, userroleid integer)
+RETURNS TABLE (l dbo.salesorderline, userinitials text, userroleid integer, userrolename text) LANGUAGE sql STABLE AS $$
+    SELECT l, u.userinitials, u.userroleid, (SELECT r.userrolename FROM dbo.dbuserrole r WHERE r.userroleid = u.userroleid)
+    FROM dbo.salesorderline l LEFT JOIN dbo.dbuser u ON u.dbuserid = l.processedbyuid
+    WHERE l.checkedindate IS NOT NULL AND ($1 IS NULL OR l.checkedindate >= $1) AND ($2 IS NULL OR l.checkedindate <= $2)
+      AND ($3 IS NULL OR l.assetmodelid = $3) AND ($4 IS NULL OR l.assettypeid = $4)
+      AND ($5 IS NULL OR l.consignmentclientid = $5) AND ($6 IS NULL OR l.processedbyuid = $6)
+      AND ($7 IS NULL OR l.servicecontractid = $7) AND ($8 IS NULL OR u.userroleid = $8)
+$$;
+
+CREATE TYPE dbo."usp_getsalesorderline_operativesummarytotallist_row" AS ("assetcheckedincount" integer, "assetmodelid" integer, "assettypeid" integer, "consignmentclientid" integer, "destroyedcount" integer, "functionaltestcount" integer, "loadtestcount" integer, "packingcount" integer, "paintcheckcount" integer, "processedbyuid" integer, "processeddate" date, "processeduserinitials" text, "servicecontractid" integer, "visualtestcount" integer, "userroleid" integer, "userrolename" text, "checkinphotocount" integer, "dispatchorderpick" text, "stocktakeassetcount" integer, "capsappliedcount" integer);
+CREATE FUNCTION dbo.usp_GetSalesOrderLine_OperativeSummaryTotalList(datefrom date DEFAULT NULL, dateto date DEFAULT NULL,
+        assetmodelid integer DEFAULT NULL, assettypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL,
+        processedbyuid integer DEFAULT NULL, servicecontractid integer DEFAULT NULL, userroleid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getsalesorderline_operativesummarytotallist_row LANGUAGE sql STABLE AS $$
+    SELECT count(*)::int, $3, $4, $5, count(*) FILTER (WHERE x.isdestroyed)::int,
+           count(*) FILTER (WHERE x.hasfunctionaltestcomplete)::int, count(*) FILTER (WHERE x.hasloadtestcomplete)::int,
+           count(*) FILTER (WHERE x.haspackingcomplete)::int, count(*) FILTER (WHERE x.hascleaningcheckcomplete)::int,
+           x.processedbyuid, x.checkedindate, x.userinitials, $7, count(*) FILTER (WHERE x.hasvisualtestcomplete)::int,
+           x.opuserroleid, x.opuserrolename, count(*) FILTER (WHERE x.filerefid IS NOT NULL)::int,
+           (count(*) FILTER (WHERE x.dispatchorderid IS NOT NULL))::text, 0, coalesce(sum(x.noofcaps), 0)::int
+    FROM (SELECT (o.l).*, o.userinitials, o.userroleid AS opuserroleid, o.userrolename AS opuserrolename
+          FROM dbo.OperativeSummary_Lines($1, $2, $3, $4, $5, $6, $7, $8) o) x
+    GROUP BY x.checkedindate, x.processedbyuid, x.userinitials, x.opuserroleid, x.opuserrolename
+    ORDER BY x.checkedindate DESC, x.userinitials
+$$;
+
+CREATE TYPE dbo."usp_getsalesorderline_operativesummarysubtotallist_row" AS ("assetcheckedincount" integer, "assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "destroyedcount" integer, "expectedoradditionalassetcheckedincount" integer, "foreignassetcheckedincount" integer, "functionaltestcount" integer, "functionaltestcriticalfailcount" integer, "functionaltestnoncriticalfailcount" integer, "functionaltestpassedwithoutrepaircount" integer, "functionaltestpassedwithrepaircount" integer, "loadtestcount" integer, "loadtestcriticalfailcount" integer, "loadtestnoncriticalfailcount" integer, "loadtestpassedwithoutrepaircount" integer, "loadtestpassedwithrepaircount" integer, "noofcapscount" integer, "packingcount" integer, "packingcriticalfailcount" integer, "packingnoncriticalfailcount" integer, "packingpassedwithoutrepaircount" integer, "packingpassedwithrepaircount" integer, "paintcheckcount" integer, "paintcheckcriticalfailcount" integer, "paintchecknoncriticalfailcount" integer, "paintcheckpassedwithoutrepaircount" integer, "paintcheckpassedwithrepaircount" integer, "processedbyuid" integer, "processeddate" date, "processeduserinitials" text, "servicecontractid" integer, "servicecontractname" text, "visualtestcount" integer, "visualtestcriticalfailcount" integer, "visualtestnoncriticalfailcount" integer, "visualtestpassedwithoutrepaircount" integer, "visualtestpassedwithrepaircount" integer, "userroleid" integer, "userrolename" text, "servicetypename" text, "checkinphotocount" integer, "dispatchorderpickcount" integer, "stocktakeassetcount" integer);
+CREATE FUNCTION dbo.usp_GetSalesOrderLine_OperativeSummarySubTotalList(datefrom date DEFAULT NULL, dateto date DEFAULT NULL,
+        assetmodelid integer DEFAULT NULL, assettypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL,
+        processedbyuid integer DEFAULT NULL, servicecontractid integer DEFAULT NULL, userroleid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getsalesorderline_operativesummarysubtotallist_row LANGUAGE sql STABLE AS $$
+    SELECT count(*)::int, x.assetmodelid, (SELECT m.assetmodelname FROM dbo.assetmodel m WHERE m.assetmodelid = x.assetmodelid),
+           x.assettypeid, (SELECT t.assettypename FROM dbo.assettype t WHERE t.assettypeid = x.assettypeid),
+           x.consignmentclientid, (SELECT c.clientname FROM dbo.client c WHERE c.clientid = x.consignmentclientid),
+           count(*) FILTER (WHERE x.isdestroyed)::int, count(*) FILTER (WHERE coalesce(x.assetmatchtypeid, 1) NOT IN (3, 4, 10))::int,
+           count(*) FILTER (WHERE x.assetmatchtypeid IN (3, 4, 10))::int,
+           count(*) FILTER (WHERE x.hasfunctionaltestcomplete)::int, count(*) FILTER (WHERE x.isfunctionaltestcriticalfail)::int,
+           count(*) FILTER (WHERE x.isfunctionaltestfail)::int, count(*) FILTER (WHERE x.isfunctionaltestpass)::int,
+           count(*) FILTER (WHERE x.isfunctionaltestpassafterrepair)::int,
+           count(*) FILTER (WHERE x.hasloadtestcomplete)::int, count(*) FILTER (WHERE x.isloadtestcriticalfail)::int,
+           count(*) FILTER (WHERE x.isloadtestfail)::int, count(*) FILTER (WHERE x.isloadtestpass)::int,
+           count(*) FILTER (WHERE x.isloadtestpassafterrepair)::int, coalesce(sum(x.noofcaps), 0)::int,
+           count(*) FILTER (WHERE x.haspackingcomplete)::int, 0, 0, count(*) FILTER (WHERE x.haspackingcomplete)::int, 0,
+           count(*) FILTER (WHERE x.hascleaningcheckcomplete)::int, 0, 0, count(*) FILTER (WHERE x.hascleaningcheckcomplete)::int, 0,
+           x.processedbyuid, x.checkedindate, x.userinitials, x.servicecontractid,
+           (SELECT s.servicecontractname FROM dbo.servicecontract s WHERE s.servicecontractid = x.servicecontractid),
+           count(*) FILTER (WHERE x.hasvisualtestcomplete)::int, count(*) FILTER (WHERE x.isvisualtestcriticalfail)::int,
+           count(*) FILTER (WHERE x.isvisualtestfail)::int, count(*) FILTER (WHERE x.isvisualtestpass)::int,
+           count(*) FILTER (WHERE x.isvisualtestpassafterrepair)::int, x.opuserroleid, x.opuserrolename,
+           (SELECT t.servicetypename FROM dbo.servicecontract s JOIN dbo.servicetype t ON t.servicetypeid = s.servicetypeid
+            WHERE s.servicecontractid = x.servicecontractid),
+           count(*) FILTER (WHERE x.filerefid IS NOT NULL)::int, count(*) FILTER (WHERE x.dispatchorderid IS NOT NULL)::int, 0
+    FROM (SELECT (o.l).*, o.userinitials, o.userroleid AS opuserroleid, o.userrolename AS opuserrolename
+          FROM dbo.OperativeSummary_Lines($1, $2, $3, $4, $5, $6, $7, $8) o) x
+    GROUP BY x.checkedindate, x.processedbyuid, x.userinitials, x.opuserroleid, x.opuserrolename, x.consignmentclientid,
+             x.assettypeid, x.assetmodelid, x.servicecontractid
+    ORDER BY x.checkedindate DESC, x.userinitials
+$$;
