@@ -88,6 +88,10 @@ Public Class AssetFlowTests
     Assert.True(_dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, placed.LineID, Nothing).Success)
     Dim steps = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID)
     Dim stepID = steps.Data.Rows.Cast(Of DataRow).Single().Field(Of Integer)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMID)
+    ' The step's editor reads its asset from the step (AssetServiceItem.Editor's DataBinder).
+    Dim editor = _dal.AssetServiceItem.Get(stepID)
+    Assert.True(editor.Success, editor.ExtendedErrorMessage)
+    Assert.Equal("AF-PROCESS", editor.GetSingleValue(Of String)(Silos.AssetServiceItem.Fields.ASSETSERIALNO, True))
     Dim saved = _dal.AssetServiceItem.Save(stepID, "no marks", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
     Assert.True(saved.Success, saved.ExtendedErrorMessage)
 

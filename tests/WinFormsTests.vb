@@ -82,6 +82,26 @@ Public Class WinFormsTests
     End Sub
 
     <Fact>
+    Public Sub GridThatTakesNoNewRowsOffersNoBlankRow()
+        ' A grid made without its insertable flag (Stocktake Details' Stock Cages) shows only its rows, though its DataBinder sets IsInsertable.
+        Dim grid As New RalnoRo.WinForms.Controls.Grids.Grid("Grid", GetType(WinFormsTests), Nothing, PermissionType.Editable)
+        Using form As New System.Windows.Forms.Form
+            form.Controls.Add(grid)
+            form.Show()
+            Dim table As New DataTable
+            table.Columns.Add("Name", GetType(String))
+            table.Rows.Add("C1")
+            Dim view = CType(grid.Controls(0), Telerik.WinControls.UI.RadGridView).GridControl
+            grid.RefreshGrid(table)
+            view.Columns.Add(New System.Windows.Forms.DataGridViewTextBoxColumn With {.DataPropertyName = "Name"})
+            grid.RefreshGrid(table)
+            grid.IsInsertable = True
+            grid.ControlPermissions.RuntimePermissionType = PermissionType.Enabled
+            Assert.Equal(1, view.Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Configuration_KeepsFirstAbortReasonUntilCleared()
         Dim configuration As New TestConfiguration
         configuration.SetAbortAndClose(New InvalidOperationException("first"), Nothing, "id=1", "Could not load")

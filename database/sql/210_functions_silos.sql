@@ -888,15 +888,6 @@ $$;
 -- AssetServiceItem
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/AssetServiceItem
-CREATE TYPE dbo."usp_getassetserviceitem_row" AS ("assetserviceitemid" integer);
-CREATE FUNCTION dbo."usp_getassetserviceitem"("assetserviceitemid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetserviceitem_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserviceitemid"
-    FROM dbo."assetserviceitem" t
-    WHERE ($1 IS NULL OR t."assetserviceitemid" = $1)
-    ORDER BY t."assetserviceitemid"
-$$;
 
 -- Silos/AssetServiceItem_CodeAndFailureExport
 CREATE TYPE dbo."usp_getassetserviceitem_codeandfailureexport_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetserviceitemstatusname" text, "assetstatusname" text, "assettypeid" integer, "failurecategoryid" integer, "failurecategoryname" text, "filterassetserviceitemstatusid" integer, "isinstock" boolean, "islast" boolean, "posttestresulttext" text, "pretestresulttext" text, "processeddatetime" timestamp, "repairsuccessynanswerid" integer, "repairsuccessynanswername" text, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemfullname" text, "serviceitemnotes" text, "serviceitemtypeid" integer, "softwarecode" text, "assettypename" text, "consignmentclientname" text, "consignmentclientid" integer);

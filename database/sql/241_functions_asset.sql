@@ -217,6 +217,39 @@ BEGIN
     END IF;
 END $$;
 
+-- A processing step (AssetServiceItem.Editor): its result, its asset and line, the steps before and after it.
+CREATE TYPE dbo.usp_getassetserviceitem_row AS (assetserviceitemid integer, notes text, serviceitemid integer, softwarecode text,
+    hassoftwarecode boolean, assetserviceitemfullname text, repairsuccessynanswerid integer, istestresultdiff boolean, isrepairable boolean,
+    assetserviceitemstatusname text, compositetrafficlightid integer, salesorderlineid integer, posttestresulttext text,
+    pretestresulttext text, isprocessinglocked boolean, clientid integer, compositefailurecode text, nextassetserviceitemid integer,
+    prevassetserviceitemid integer, assetserialno text, serviceitemfullname text, iscompositecriticalfail boolean, isfail boolean,
+    salesorderid integer, isprocessed boolean, isdestructionapproved boolean, isdispatchapproved boolean, istransferred boolean,
+    iscriticalfail boolean, subsequentprocesseditemcount integer, cannibalisepartsynanswerid integer,
+    isautodestructionapprovedoncriticalfail boolean, isnotsimrecoveryorreplacement boolean, simimeino text, ispass boolean,
+    iscannibalisepartsreq boolean, issimimeinoreq boolean, iscannibaliseparts boolean, isallsimrecoveryorreplacement boolean);
+CREATE FUNCTION dbo.usp_GetAssetServiceItem(assetserviceitemid integer DEFAULT NULL)
+RETURNS SETOF dbo.usp_getassetserviceitem_row LANGUAGE sql STABLE AS $$
+    SELECT s.assetserviceitemid, s.serviceitemnotes, s.serviceitemid, s.softwarecode, coalesce(i.hassoftwarecode, false),
+        s.serviceitemfullname, s.repairsuccessynanswerid, coalesce(i.istestresultdiff, false), true,
+        coalesce(s.assetserviceitemstatusname, 'Pending'), s.trafficlightid, s.salesorderlineid, s.posttestresulttext,
+        s.pretestresulttext, coalesce(x.isdispatchapproved, false) OR coalesce(x.isdestructionapproved, false),
+        x.consignmentclientid, s.compositefailurecode,
+        (SELECT min(n.assetserviceitemid) FROM dbo.assetserviceitem n WHERE n.salesorderlineid = s.salesorderlineid AND n.assetserviceitemid > s.assetserviceitemid),
+        (SELECT max(n.assetserviceitemid) FROM dbo.assetserviceitem n WHERE n.salesorderlineid = s.salesorderlineid AND n.assetserviceitemid < s.assetserviceitemid),
+        coalesce(s.assetserialno, x.assetserialno), s.serviceitemfullname, nullif(s.compositefailurecode, '') IS NOT NULL,
+        nullif(s.compositefailurecode, '') IS NOT NULL, x.salesorderid, s.processeddatetime IS NOT NULL,
+        coalesce(x.isdestructionapproved, false), coalesce(x.isdispatchapproved, false), false, nullif(s.compositefailurecode, '') IS NOT NULL,
+        (SELECT count(*)::int FROM dbo.assetserviceitem n WHERE n.salesorderlineid = s.salesorderlineid AND n.assetserviceitemid > s.assetserviceitemid
+            AND n.processeddatetime IS NOT NULL),
+        NULL::integer, false, true, x.simimeino, s.processeddatetime IS NOT NULL AND nullif(s.compositefailurecode, '') IS NULL,
+        false, false, false, false
+    FROM dbo.assetserviceitem s
+    LEFT JOIN dbo.salesorderline x ON x.salesorderlineid = s.salesorderlineid
+    LEFT JOIN dbo.serviceitem i ON i.serviceitemid = s.serviceitemid
+    WHERE ($1 IS NULL OR s.assetserviceitemid = $1)
+    ORDER BY s.assetserviceitemid
+$$;
+
 -- Service Contract Req: the service contract given goes to the line given, else to every checked-in line
 -- without one that matches the filters; its asset leaves the "Service Contract Req" status.
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_ServiceContractID(servicecontractid integer DEFAULT NULL, assetmodelid integer DEFAULT NULL,

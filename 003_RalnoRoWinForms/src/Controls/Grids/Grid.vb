@@ -38,8 +38,9 @@ Namespace Controls.Grids
             _columnsType = columnsType
             Me.KeyColumnName = keyColumnName
             ' The flag after the security group: the maintenance lists (Titles, Hauliers, VAT rates ...)
-            ' take new rows in the grid's last row.
+            ' take new rows in the grid's last row; a grid made without it takes none, whatever its DataBinder sets.
             Me.IsInsertable = isInsertable
+            _isDesignInsertable = isInsertable
             Controls.Add(TelerikGrid)
             Dock = DockStyle.Fill
             ' The screens' permission argument is the grid's state before its rows load: the runtime
@@ -61,6 +62,7 @@ Namespace Controls.Grids
 
         Public ReadOnly Property KeyColumnName As String
         Public Property IsInsertable As Boolean
+        Private ReadOnly _isDesignInsertable As Boolean
         Public Property IsDirty As Boolean
         Public Property IsInitialised As Boolean
         Public Property Data As DataTable
@@ -327,7 +329,7 @@ Namespace Controls.Grids
         Public Overrides Sub ApplyFullAccess()
             MyBase.ApplyFullAccess()
             TelerikGrid.ReadOnly = False
-            TelerikGrid.AllowAddNewRow = IsInsertable
+            TelerikGrid.AllowAddNewRow = IsInsertable AndAlso _isDesignInsertable
         End Sub
 
         Public Overrides Sub ApplyReadOnly()
