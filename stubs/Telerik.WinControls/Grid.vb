@@ -325,6 +325,27 @@ Namespace Telerik.WinControls.UI
         Private _addedRow As DataRow
         Private _isAddedRowEdited As Boolean
 
+        Private Shared ReadOnly FirstColumnField As Reflection.FieldInfo = GetType(DataGridView).GetField("first_col_index", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+
+        ''' <summary>
+        ''' Scrolled sideways, the first column shown is the first shown one, in display order, whose
+        ''' right edge passes the scrollbar's offset (Mono's own handler counts hidden columns and
+        ''' stops short of the last ones).
+        ''' </summary>
+        Public Sub New()
+            AddHandler HorizontalScrollBar.Scroll, Sub(s, e)
+                                                       If FirstColumnField Is Nothing Then Exit Sub
+                                                       Dim right = 0
+                                                       For Each column In Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible AndAlso Not c.Frozen).OrderBy(Function(c) c.DisplayIndex)
+                                                           right += column.Width
+                                                           If right <= e.NewValue Then Continue For
+                                                           FirstColumnField.SetValue(Me, column.DisplayIndex)
+                                                           Invalidate()
+                                                           Exit For
+                                                       Next
+                                                   End Sub
+        End Sub
+
         Friend Function IsAddedRow(row As DataRow) As Boolean
             Return row IsNot Nothing AndAlso row Is _addedRow AndAlso row.RowState = DataRowState.Added
         End Function
