@@ -170,14 +170,14 @@ Namespace SalesOrderLine_Processing.Selector
             ' The 10 right padding keeps the clear button apart from cancel, which has none.
             viewSections(1).ViewColumns(0).ViewRows(1).ViewCells.Add(New Layout.Views.ViewCell() With {
 .Control = _cfg.Fields.MainClearButton,
-.WidthSizeType = Windows.Forms.SizeType.AutoSize,
+.WidthSizeType = Windows.Forms.SizeType.Absolute,
 .Width = 100,
 .Padding = New Padding(0, 10, 10, 0)
 })
 
             viewSections(1).ViewColumns(0).ViewRows(1).ViewCells.Add(New Layout.Views.ViewCell() With {
     .Control = _cfg.Fields.MainCancelButton,
-    .WidthSizeType = Windows.Forms.SizeType.AutoSize,
+    .WidthSizeType = Windows.Forms.SizeType.Absolute,
     .Width = 100,
     .Padding = New Padding(0, 10, 0, 0)
 })
