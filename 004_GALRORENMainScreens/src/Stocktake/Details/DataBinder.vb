@@ -390,7 +390,8 @@ Namespace Stocktake.Details
 						StocktakeAssetAuditGrid_DATA.CacheItem = APSV.DataLayer.StocktakeAssetAudit.Get(.StocktakeID)
 						If StocktakeAssetAuditGrid_DATA.CacheItem.Success = False Then Throw New ScreenDataException(StocktakeAssetAuditGrid_DATA.CacheItem)
 						.StocktakeAssetAuditGrid.ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
-						With StocktakeAssetAuditGrid_DATA.CacheItem.Data
+						Dim gridData = StocktakeAssetAuditGrid_DATA.CacheItem.Data
+						With gridData
 							' These five columns must be added before any error row is copied in
 							' below. Error rows come from a grid table that already had them, and
 							' setting ItemArray with more values than the table has columns
@@ -410,7 +411,7 @@ Namespace Stocktake.Details
 								' Loaded rows whose ID is null never match, since comparing
 								' Nothing with a value does not give True.
 								If stocktakeAssetAuditID Is Nothing = False Then
-									Dim sourceRows = StocktakeAssetAuditGrid_DATA.CacheItem.Data.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeAssetAuditGrid_Columns.StocktakeAssetAuditID.ColumnName) = stocktakeAssetAuditID).Select(Function(row) row)
+									Dim sourceRows = gridData.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeAssetAuditGrid_Columns.StocktakeAssetAuditID.ColumnName) = stocktakeAssetAuditID).Select(Function(row) row)
 									If sourceRows.Any = False Then
 										Dim errorMessage As String = errorRow.Field(Of String)(Fields.StocktakeAssetAuditGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
 										' Each message box entry is the ID column name and value,
@@ -425,11 +426,11 @@ Namespace Stocktake.Details
 										' failed, with their error flag and text, instead of the
 										' stored values. Only the first row with a matching ID is
 										' replaced.
-										StocktakeAssetAuditGrid_DATA.CacheItem.Data.Rows(StocktakeAssetAuditGrid_DATA.CacheItem.Data.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
+										gridData.Rows(gridData.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
 									End If
 								Else
 									' Handle new-row errors, add to top of grid data:
-									Dim newRow As DataRow = StocktakeAssetAuditGrid_DATA.CacheItem.Data.NewRow
+									Dim newRow As DataRow = gridData.NewRow
 									' An error row with no ID was a new row that never saved. Its
 									' values are copied into a fresh row because a DataRow can
 									' belong to only one table.
@@ -438,7 +439,7 @@ Namespace Stocktake.Details
 									' Each new-row error goes to index 0, so several of them end
 									' up in reverse order. Error rows A then B show as B above A,
 									' and both sit above the loaded rows.
-									StocktakeAssetAuditGrid_DATA.CacheItem.Data.Rows.InsertAt(newRow, 0)
+									gridData.Rows.InsertAt(newRow, 0)
 								End If
 							Next errorRow
 							If errorDeletedRowIDs.Count > 0 Then
@@ -465,7 +466,7 @@ Namespace Stocktake.Details
 						' errors again.
 						.StocktakeAssetAuditGrid.ErrorData = Nothing
 
-						.StocktakeAssetAuditGrid.RefreshGrid(StocktakeAssetAuditGrid_DATA.CacheItem.Data)
+						.StocktakeAssetAuditGrid.RefreshGrid(gridData)
 						.StocktakeAssetAuditGrid.ControlPermissions.DesignPermissionType = PermissionType.ReadWrite
 					Else
 						.StocktakeAssetAuditGrid.ControlPermissions.DesignPermissionType = PermissionType.Hidden
@@ -503,7 +504,8 @@ Namespace Stocktake.Details
 						StocktakeStockLocationGrid_DATA.CacheItem = APSV.DataLayer.StocktakeStockLocation_StockLocationList.Get(.StocktakeID)
 						If StocktakeStockLocationGrid_DATA.CacheItem.Success = False Then Throw New ScreenDataException(StocktakeStockLocationGrid_DATA.CacheItem)
 						.StocktakeStockLocationGrid.ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
-						With StocktakeStockLocationGrid_DATA.CacheItem.Data
+						Dim gridData = StocktakeStockLocationGrid_DATA.CacheItem.Data
+						With gridData
 							.Columns.Add(New DataColumn(Fields.StocktakeStockLocationGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Boolean)) With {.DefaultValue = True})
 							.Columns.Add(New DataColumn(Fields.StocktakeStockLocationGrid_Columns.COLUMN_ISDELETED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
 							.Columns.Add(New DataColumn(Fields.StocktakeStockLocationGrid_Columns.COLUMN_HASCHANGED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
@@ -516,19 +518,19 @@ Namespace Stocktake.Details
 							For Each errorRow As DataRow In .StocktakeStockLocationGrid.ErrorData.Rows
 								Dim stocktakeStockLocationID As Integer? = errorRow.Field(Of Integer?)(Fields.StocktakeStockLocationGrid_Columns.StocktakeStockLocationID.ColumnName)
 								If stocktakeStockLocationID Is Nothing = False Then
-									Dim sourceRows = StocktakeStockLocationGrid_DATA.CacheItem.Data.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeStockLocationGrid_Columns.StocktakeStockLocationID.ColumnName) = stocktakeStockLocationID).Select(Function(row) row)
+									Dim sourceRows = gridData.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeStockLocationGrid_Columns.StocktakeStockLocationID.ColumnName) = stocktakeStockLocationID).Select(Function(row) row)
 									If sourceRows.Any = False Then
 										Dim errorMessage As String = errorRow.Field(Of String)(Fields.StocktakeStockLocationGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
 										errorDeletedRowIDs.Add(String.Format("{0}: {1}{2}{3}", Fields.StocktakeStockLocationGrid_Columns.StocktakeStockLocationID.ColumnName, stocktakeStockLocationID, vbNewLine, String.Format("{0}{1}", errorMessage.Substring(errorMessage.IndexOf("*"c)), vbNewLine) & ""))
 									Else
-										StocktakeStockLocationGrid_DATA.CacheItem.Data.Rows(StocktakeStockLocationGrid_DATA.CacheItem.Data.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
+										gridData.Rows(gridData.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
 									End If
 								Else
 									' Handle new-row errors, add to top of grid data:
-									Dim newRow As DataRow = StocktakeStockLocationGrid_DATA.CacheItem.Data.NewRow
+									Dim newRow As DataRow = gridData.NewRow
 									newRow.ItemArray = errorRow.ItemArray
 
-									StocktakeStockLocationGrid_DATA.CacheItem.Data.Rows.InsertAt(newRow, 0)
+									gridData.Rows.InsertAt(newRow, 0)
 								End If
 							Next errorRow
 							If errorDeletedRowIDs.Count > 0 Then
@@ -550,7 +552,7 @@ Namespace Stocktake.Details
 						End If
 						.StocktakeStockLocationGrid.ErrorData = Nothing
 
-						.StocktakeStockLocationGrid.RefreshGrid(StocktakeStockLocationGrid_DATA.CacheItem.Data)
+						.StocktakeStockLocationGrid.RefreshGrid(gridData)
 						.StocktakeStockLocationGrid.ControlPermissions.DesignPermissionType = PermissionType.ReadWrite
 					Else
 						.StocktakeStockLocationGrid.ControlPermissions.DesignPermissionType = PermissionType.Hidden
@@ -581,7 +583,8 @@ Namespace Stocktake.Details
 						StocktakeStockLocation_StockCageGrid_DATA.CacheItem = APSV.DataLayer.StocktakeStockLocation_StockCageList.Get(Nothing, .StocktakeID)
 						If StocktakeStockLocation_StockCageGrid_DATA.CacheItem.Success = False Then Throw New ScreenDataException(StocktakeStockLocation_StockCageGrid_DATA.CacheItem)
 						.StocktakeStockLocation_StockCageGrid.ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
-						With StocktakeStockLocation_StockCageGrid_DATA.CacheItem.Data
+						Dim gridData = StocktakeStockLocation_StockCageGrid_DATA.CacheItem.Data
+						With gridData
 							.Columns.Add(New DataColumn(Fields.StocktakeStockLocation_StockCageGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Boolean)) With {.DefaultValue = True})
 							.Columns.Add(New DataColumn(Fields.StocktakeStockLocation_StockCageGrid_Columns.COLUMN_ISDELETED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
 							.Columns.Add(New DataColumn(Fields.StocktakeStockLocation_StockCageGrid_Columns.COLUMN_HASCHANGED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
@@ -594,19 +597,19 @@ Namespace Stocktake.Details
 							For Each errorRow As DataRow In .StocktakeStockLocation_StockCageGrid.ErrorData.Rows
 								Dim stocktakeStockLocationID As Integer? = errorRow.Field(Of Integer?)(Fields.StocktakeStockLocation_StockCageGrid_Columns.StocktakeStockLocationID.ColumnName)
 								If stocktakeStockLocationID Is Nothing = False Then
-									Dim sourceRows = StocktakeStockLocation_StockCageGrid_DATA.CacheItem.Data.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeStockLocation_StockCageGrid_Columns.StocktakeStockLocationID.ColumnName) = stocktakeStockLocationID).Select(Function(row) row)
+									Dim sourceRows = gridData.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeStockLocation_StockCageGrid_Columns.StocktakeStockLocationID.ColumnName) = stocktakeStockLocationID).Select(Function(row) row)
 									If sourceRows.Any = False Then
 										Dim errorMessage As String = errorRow.Field(Of String)(Fields.StocktakeStockLocation_StockCageGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
 										errorDeletedRowIDs.Add(String.Format("{0}: {1}{2}{3}", Fields.StocktakeStockLocation_StockCageGrid_Columns.StocktakeStockLocationID.ColumnName, stocktakeStockLocationID, vbNewLine, String.Format("{0}{1}", errorMessage.Substring(errorMessage.IndexOf("*"c)), vbNewLine) & ""))
 									Else
-										StocktakeStockLocation_StockCageGrid_DATA.CacheItem.Data.Rows(StocktakeStockLocation_StockCageGrid_DATA.CacheItem.Data.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
+										gridData.Rows(gridData.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
 									End If
 								Else
 									' Handle new-row errors, add to top of grid data:
-									Dim newRow As DataRow = StocktakeStockLocation_StockCageGrid_DATA.CacheItem.Data.NewRow
+									Dim newRow As DataRow = gridData.NewRow
 									newRow.ItemArray = errorRow.ItemArray
 
-									StocktakeStockLocation_StockCageGrid_DATA.CacheItem.Data.Rows.InsertAt(newRow, 0)
+									gridData.Rows.InsertAt(newRow, 0)
 								End If
 							Next errorRow
 							If errorDeletedRowIDs.Count > 0 Then
@@ -626,7 +629,7 @@ Namespace Stocktake.Details
 						End If
 						.StocktakeStockLocation_StockCageGrid.ErrorData = Nothing
 
-						.StocktakeStockLocation_StockCageGrid.RefreshGrid(StocktakeStockLocation_StockCageGrid_DATA.CacheItem.Data)
+						.StocktakeStockLocation_StockCageGrid.RefreshGrid(gridData)
 						.StocktakeStockLocation_StockCageGrid.ControlPermissions.DesignPermissionType = PermissionType.ReadWrite
 					Else
 						.StocktakeStockLocation_StockCageGrid.ControlPermissions.DesignPermissionType = PermissionType.Hidden
@@ -657,7 +660,8 @@ Namespace Stocktake.Details
 						StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem = APSV.DataLayer.StocktakeStockLocation_DispatchPalletList.Get(Nothing, .StocktakeID)
 						If StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem.Success = False Then Throw New ScreenDataException(StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem)
 						.StocktakeStockLocation_DispatchPalletGrid.ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
-						With StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem.Data
+						Dim gridData = StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem.Data
+						With gridData
 							.Columns.Add(New DataColumn(Fields.StocktakeStockLocation_DispatchPalletGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Boolean)) With {.DefaultValue = True})
 							.Columns.Add(New DataColumn(Fields.StocktakeStockLocation_DispatchPalletGrid_Columns.COLUMN_ISDELETED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
 							.Columns.Add(New DataColumn(Fields.StocktakeStockLocation_DispatchPalletGrid_Columns.COLUMN_HASCHANGED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
@@ -670,19 +674,19 @@ Namespace Stocktake.Details
 							For Each errorRow As DataRow In .StocktakeStockLocation_DispatchPalletGrid.ErrorData.Rows
 								Dim stocktakeStockLocationID As Integer? = errorRow.Field(Of Integer?)(Fields.StocktakeStockLocation_DispatchPalletGrid_Columns.StocktakeStockLocationID.ColumnName)
 								If stocktakeStockLocationID Is Nothing = False Then
-									Dim sourceRows = StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem.Data.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeStockLocation_DispatchPalletGrid_Columns.StocktakeStockLocationID.ColumnName) = stocktakeStockLocationID).Select(Function(row) row)
+									Dim sourceRows = gridData.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeStockLocation_DispatchPalletGrid_Columns.StocktakeStockLocationID.ColumnName) = stocktakeStockLocationID).Select(Function(row) row)
 									If sourceRows.Any = False Then
 										Dim errorMessage As String = errorRow.Field(Of String)(Fields.StocktakeStockLocation_DispatchPalletGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
 										errorDeletedRowIDs.Add(String.Format("{0}: {1}{2}{3}", Fields.StocktakeStockLocation_DispatchPalletGrid_Columns.StocktakeStockLocationID.ColumnName, stocktakeStockLocationID, vbNewLine, String.Format("{0}{1}", errorMessage.Substring(errorMessage.IndexOf("*"c)), vbNewLine) & ""))
 									Else
-										StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem.Data.Rows(StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem.Data.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
+										gridData.Rows(gridData.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
 									End If
 								Else
 									' Handle new-row errors, add to top of grid data:
-									Dim newRow As DataRow = StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem.Data.NewRow
+									Dim newRow As DataRow = gridData.NewRow
 									newRow.ItemArray = errorRow.ItemArray
 
-									StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem.Data.Rows.InsertAt(newRow, 0)
+									gridData.Rows.InsertAt(newRow, 0)
 								End If
 							Next errorRow
 							If errorDeletedRowIDs.Count > 0 Then
@@ -702,7 +706,7 @@ Namespace Stocktake.Details
 						End If
 						.StocktakeStockLocation_DispatchPalletGrid.ErrorData = Nothing
 
-						.StocktakeStockLocation_DispatchPalletGrid.RefreshGrid(StocktakeStockLocation_DispatchPalletGrid_DATA.CacheItem.Data)
+						.StocktakeStockLocation_DispatchPalletGrid.RefreshGrid(gridData)
 						.StocktakeStockLocation_DispatchPalletGrid.ControlPermissions.DesignPermissionType = PermissionType.ReadWrite
 					Else
 						.StocktakeStockLocation_DispatchPalletGrid.ControlPermissions.DesignPermissionType = PermissionType.Hidden
@@ -734,7 +738,8 @@ Namespace Stocktake.Details
 						StocktakeItemGrid_DATA.CacheItem = APSV.DataLayer.StocktakeItem_FullList.Get(False, False, .StocktakeItem_StocktakeStockLocationIDFilterComboBox.SelectedValue, Nothing, .StocktakeItem_StocktakeItemStatusIDFilterComboBox.SelectedValue, .StocktakeID, False, False)
 						If StocktakeItemGrid_DATA.CacheItem.Success = False Then Throw New ScreenDataException(StocktakeItemGrid_DATA.CacheItem)
 						.StocktakeItemGrid.ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
-						With StocktakeItemGrid_DATA.CacheItem.Data
+						Dim gridData = StocktakeItemGrid_DATA.CacheItem.Data
+						With gridData
 							.Columns.Add(New DataColumn(Fields.StocktakeItemGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Boolean)) With {.DefaultValue = True})
 							.Columns.Add(New DataColumn(Fields.StocktakeItemGrid_Columns.COLUMN_ISDELETED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
 							.Columns.Add(New DataColumn(Fields.StocktakeItemGrid_Columns.COLUMN_HASCHANGED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
@@ -747,19 +752,19 @@ Namespace Stocktake.Details
 							For Each errorRow As DataRow In .StocktakeItemGrid.ErrorData.Rows
 								Dim stocktakeItemID As Integer? = errorRow.Field(Of Integer?)(Fields.StocktakeItemGrid_Columns.CompositeStocktakeItemID.ColumnName)
 								If stocktakeItemID Is Nothing = False Then
-									Dim sourceRows = StocktakeItemGrid_DATA.CacheItem.Data.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeItemGrid_Columns.CompositeStocktakeItemID.ColumnName) = stocktakeItemID).Select(Function(row) row)
+									Dim sourceRows = gridData.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeItemGrid_Columns.CompositeStocktakeItemID.ColumnName) = stocktakeItemID).Select(Function(row) row)
 									If sourceRows.Any = False Then
 										Dim errorMessage As String = errorRow.Field(Of String)(Fields.StocktakeItemGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
 										errorDeletedRowIDs.Add(String.Format("{0}: {1}{2}{3}", Fields.StocktakeItemGrid_Columns.CompositeStocktakeItemID.ColumnName, stocktakeItemID, vbNewLine, String.Format("{0}{1}", errorMessage.Substring(errorMessage.IndexOf("*"c)), vbNewLine) & ""))
 									Else
-										StocktakeItemGrid_DATA.CacheItem.Data.Rows(StocktakeItemGrid_DATA.CacheItem.Data.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
+										gridData.Rows(gridData.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
 									End If
 								Else
 									' Handle new-row errors, add to top of grid data:
-									Dim newRow As DataRow = StocktakeItemGrid_DATA.CacheItem.Data.NewRow
+									Dim newRow As DataRow = gridData.NewRow
 									newRow.ItemArray = errorRow.ItemArray
 
-									StocktakeItemGrid_DATA.CacheItem.Data.Rows.InsertAt(newRow, 0)
+									gridData.Rows.InsertAt(newRow, 0)
 								End If
 							Next errorRow
 							If errorDeletedRowIDs.Count > 0 Then
@@ -777,7 +782,7 @@ Namespace Stocktake.Details
 						End If
 						.StocktakeItemGrid.ErrorData = Nothing
 
-						.StocktakeItemGrid.RefreshGrid(StocktakeItemGrid_DATA.CacheItem.Data)
+						.StocktakeItemGrid.RefreshGrid(gridData)
 						.StocktakeItemGrid.ControlPermissions.DesignPermissionType = PermissionType.ReadWrite
 					Else
 						.StocktakeItemGrid.ControlPermissions.DesignPermissionType = PermissionType.Hidden
@@ -808,7 +813,8 @@ Namespace Stocktake.Details
 						StocktakeAssetGrid_DATA.CacheItem = APSV.DataLayer.StocktakeAsset_FullList.Get(False, False, .StocktakeAsset_StocktakeStockLocationIDFilterComboBox.SelectedValue, .StocktakeID, .StocktakeAsset_StocktakeItemStatusIDFilterComboBox.SelectedValue, Nothing)
 						If StocktakeAssetGrid_DATA.CacheItem.Success = False Then Throw New ScreenDataException(StocktakeAssetGrid_DATA.CacheItem)
 						.StocktakeAssetGrid.ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
-						With StocktakeAssetGrid_DATA.CacheItem.Data
+						Dim gridData = StocktakeAssetGrid_DATA.CacheItem.Data
+						With gridData
 							.Columns.Add(New DataColumn(Fields.StocktakeAssetGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Boolean)) With {.DefaultValue = True})
 							.Columns.Add(New DataColumn(Fields.StocktakeAssetGrid_Columns.COLUMN_ISDELETED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
 							.Columns.Add(New DataColumn(Fields.StocktakeAssetGrid_Columns.COLUMN_HASCHANGED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
@@ -821,19 +827,19 @@ Namespace Stocktake.Details
 							For Each errorRow As DataRow In .StocktakeAssetGrid.ErrorData.Rows
 								Dim stocktakeAssetID As Integer? = errorRow.Field(Of Integer?)(Fields.StocktakeAssetGrid_Columns.CompositeStocktakeAssetID.ColumnName)
 								If stocktakeAssetID Is Nothing = False Then
-									Dim sourceRows = StocktakeAssetGrid_DATA.CacheItem.Data.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeAssetGrid_Columns.CompositeStocktakeAssetID.ColumnName) = stocktakeAssetID).Select(Function(row) row)
+									Dim sourceRows = gridData.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StocktakeAssetGrid_Columns.CompositeStocktakeAssetID.ColumnName) = stocktakeAssetID).Select(Function(row) row)
 									If sourceRows.Any = False Then
 										Dim errorMessage As String = errorRow.Field(Of String)(Fields.StocktakeAssetGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
 										errorDeletedRowIDs.Add(String.Format("{0}: {1}{2}{3}", Fields.StocktakeAssetGrid_Columns.CompositeStocktakeAssetID.ColumnName, stocktakeAssetID, vbNewLine, String.Format("{0}{1}", errorMessage.Substring(errorMessage.IndexOf("*"c)), vbNewLine) & ""))
 									Else
-										StocktakeAssetGrid_DATA.CacheItem.Data.Rows(StocktakeAssetGrid_DATA.CacheItem.Data.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
+										gridData.Rows(gridData.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
 									End If
 								Else
 									' Handle new-row errors, add to top of grid data:
-									Dim newRow As DataRow = StocktakeAssetGrid_DATA.CacheItem.Data.NewRow
+									Dim newRow As DataRow = gridData.NewRow
 									newRow.ItemArray = errorRow.ItemArray
 
-									StocktakeAssetGrid_DATA.CacheItem.Data.Rows.InsertAt(newRow, 0)
+									gridData.Rows.InsertAt(newRow, 0)
 								End If
 							Next errorRow
 							If errorDeletedRowIDs.Count > 0 Then
@@ -851,7 +857,7 @@ Namespace Stocktake.Details
 						End If
 						.StocktakeAssetGrid.ErrorData = Nothing
 
-						.StocktakeAssetGrid.RefreshGrid(StocktakeAssetGrid_DATA.CacheItem.Data)
+						.StocktakeAssetGrid.RefreshGrid(gridData)
 						.StocktakeAssetGrid.ControlPermissions.DesignPermissionType = PermissionType.ReadWrite
 					Else
 						.StocktakeAssetGrid.ControlPermissions.DesignPermissionType = PermissionType.Hidden
@@ -882,7 +888,8 @@ Namespace Stocktake.Details
 						MovementGrid_DATA.CacheItem = APSV.DataLayer.Movement_StocktakeList.Get(.StocktakeID, .Movement_StocktakeStockLocationIDFilterComboBox.SelectedValue)
 						If MovementGrid_DATA.CacheItem.Success = False Then Throw New ScreenDataException(MovementGrid_DATA.CacheItem)
 						.MovementGrid.ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
-						With MovementGrid_DATA.CacheItem.Data
+						Dim gridData = MovementGrid_DATA.CacheItem.Data
+						With gridData
 							.Columns.Add(New DataColumn(Fields.MovementGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Boolean)) With {.DefaultValue = True})
 							.Columns.Add(New DataColumn(Fields.MovementGrid_Columns.COLUMN_ISDELETED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
 							.Columns.Add(New DataColumn(Fields.MovementGrid_Columns.COLUMN_HASCHANGED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
@@ -895,19 +902,19 @@ Namespace Stocktake.Details
 							For Each errorRow As DataRow In .MovementGrid.ErrorData.Rows
 								Dim movementID As Integer? = errorRow.Field(Of Integer?)(Fields.MovementGrid_Columns.MovementID.ColumnName)
 								If movementID Is Nothing = False Then
-									Dim sourceRows = MovementGrid_DATA.CacheItem.Data.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.MovementGrid_Columns.MovementID.ColumnName) = movementID).Select(Function(row) row)
+									Dim sourceRows = gridData.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.MovementGrid_Columns.MovementID.ColumnName) = movementID).Select(Function(row) row)
 									If sourceRows.Any = False Then
 										Dim errorMessage As String = errorRow.Field(Of String)(Fields.MovementGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
 										errorDeletedRowIDs.Add(String.Format("{0}: {1}{2}{3}", Fields.MovementGrid_Columns.MovementID.ColumnName, movementID, vbNewLine, String.Format("{0}{1}", errorMessage.Substring(errorMessage.IndexOf("*"c)), vbNewLine) & ""))
 									Else
-										MovementGrid_DATA.CacheItem.Data.Rows(MovementGrid_DATA.CacheItem.Data.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
+										gridData.Rows(gridData.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
 									End If
 								Else
 									' Handle new-row errors, add to top of grid data:
-									Dim newRow As DataRow = MovementGrid_DATA.CacheItem.Data.NewRow
+									Dim newRow As DataRow = gridData.NewRow
 									newRow.ItemArray = errorRow.ItemArray
 
-									MovementGrid_DATA.CacheItem.Data.Rows.InsertAt(newRow, 0)
+									gridData.Rows.InsertAt(newRow, 0)
 								End If
 							Next errorRow
 							If errorDeletedRowIDs.Count > 0 Then
@@ -925,7 +932,7 @@ Namespace Stocktake.Details
 						End If
 						.MovementGrid.ErrorData = Nothing
 
-						.MovementGrid.RefreshGrid(MovementGrid_DATA.CacheItem.Data)
+						.MovementGrid.RefreshGrid(gridData)
 						.MovementGrid.ControlPermissions.DesignPermissionType = PermissionType.ReadWrite
 					Else
 						.MovementGrid.ControlPermissions.DesignPermissionType = PermissionType.Hidden
@@ -956,7 +963,8 @@ Namespace Stocktake.Details
 						StockLocationMovementGrid_DATA.CacheItem = APSV.DataLayer.StockLocationMovement_StocktakeList.Get(.StocktakeID, .StockLocationMovement_StocktakeStockLocationIDFilterComboBox.SelectedValue)
 						If StockLocationMovementGrid_DATA.CacheItem.Success = False Then Throw New ScreenDataException(StockLocationMovementGrid_DATA.CacheItem)
 						.StockLocationMovementGrid.ControlPermissions.RuntimePermissionType = PermissionType.ReadWrite
-						With StockLocationMovementGrid_DATA.CacheItem.Data
+						Dim gridData = StockLocationMovementGrid_DATA.CacheItem.Data
+						With gridData
 							.Columns.Add(New DataColumn(Fields.StockLocationMovementGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Boolean)) With {.DefaultValue = True})
 							.Columns.Add(New DataColumn(Fields.StockLocationMovementGrid_Columns.COLUMN_ISDELETED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
 							.Columns.Add(New DataColumn(Fields.StockLocationMovementGrid_Columns.COLUMN_HASCHANGED.ColumnName, GetType(Boolean)) With {.DefaultValue = False})
@@ -969,19 +977,19 @@ Namespace Stocktake.Details
 							For Each errorRow As DataRow In .StockLocationMovementGrid.ErrorData.Rows
 								Dim movementID As Integer? = errorRow.Field(Of Integer?)(Fields.StockLocationMovementGrid_Columns.MovementID.ColumnName)
 								If movementID Is Nothing = False Then
-									Dim sourceRows = StockLocationMovementGrid_DATA.CacheItem.Data.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StockLocationMovementGrid_Columns.MovementID.ColumnName) = movementID).Select(Function(row) row)
+									Dim sourceRows = gridData.Rows.Cast(Of Object).Select(Function(row) DirectCast(row, DataRow)).Where(Function(row) row.Field(Of Integer?)(Fields.StockLocationMovementGrid_Columns.MovementID.ColumnName) = movementID).Select(Function(row) row)
 									If sourceRows.Any = False Then
 										Dim errorMessage As String = errorRow.Field(Of String)(Fields.StockLocationMovementGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
 										errorDeletedRowIDs.Add(String.Format("{0}: {1}{2}{3}", Fields.StockLocationMovementGrid_Columns.MovementID.ColumnName, movementID, vbNewLine, String.Format("{0}{1}", errorMessage.Substring(errorMessage.IndexOf("*"c)), vbNewLine) & ""))
 									Else
-										StockLocationMovementGrid_DATA.CacheItem.Data.Rows(StockLocationMovementGrid_DATA.CacheItem.Data.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
+										gridData.Rows(gridData.Rows.IndexOf(sourceRows(0))).ItemArray = errorRow.ItemArray
 									End If
 								Else
 									' Handle new-row errors, add to top of grid data:
-									Dim newRow As DataRow = StockLocationMovementGrid_DATA.CacheItem.Data.NewRow
+									Dim newRow As DataRow = gridData.NewRow
 									newRow.ItemArray = errorRow.ItemArray
 
-									StockLocationMovementGrid_DATA.CacheItem.Data.Rows.InsertAt(newRow, 0)
+									gridData.Rows.InsertAt(newRow, 0)
 								End If
 							Next errorRow
 							If errorDeletedRowIDs.Count > 0 Then
@@ -999,7 +1007,7 @@ Namespace Stocktake.Details
 						End If
 						.StockLocationMovementGrid.ErrorData = Nothing
 
-						.StockLocationMovementGrid.RefreshGrid(StockLocationMovementGrid_DATA.CacheItem.Data)
+						.StockLocationMovementGrid.RefreshGrid(gridData)
 						.StockLocationMovementGrid.ControlPermissions.DesignPermissionType = PermissionType.ReadWrite
 					Else
 						.StockLocationMovementGrid.ControlPermissions.DesignPermissionType = PermissionType.Hidden
