@@ -82,6 +82,30 @@ Public Class WinFormsTests
     End Sub
 
     <Fact>
+    Public Sub EditorInputsDesignedLockedOrHiddenTakeInputWhileTheirStateLayerStillLocks()
+        ' A required input designed read-only (Add Packet's Tracking Code) can be typed in.
+        Dim required As New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.IsRequired = True}
+        required.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
+        Assert.Equal(PermissionType.FullAccess, required.ControlPermissions.CurrentPermissionType)
+
+        ' An input the screen's state code takes opens after ResetState; the state still locks it.
+        Dim governed As New RalnoRo.WinForms.Controls.ComboBoxes.ComboBox
+        governed.ControlPermissions.DesignPermissionType = PermissionType.Disabled
+        Assert.Equal(PermissionType.ReadOnly, governed.ControlPermissions.CurrentPermissionType)
+        governed.ControlPermissions.ResetState()
+        Assert.Equal(PermissionType.FullAccess, governed.ControlPermissions.CurrentPermissionType)
+        governed.ControlPermissions.StatePermissionType = PermissionType.NoAccess
+        Assert.Equal(PermissionType.AccessDenied, governed.ControlPermissions.CurrentPermissionType)
+
+        ' A control designed hidden (the order picker's search box) is shown.
+        Dim search As New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox
+        search.ControlPermissions.DesignPermissionType = PermissionType.Hide
+        search.ControlPermissions.ApplyPermissionType()
+        Assert.True(search.Visible)
+        Assert.Equal(PermissionType.FullAccess, search.ControlPermissions.CurrentPermissionType)
+    End Sub
+
+    <Fact>
     Public Sub Configuration_KeepsFirstAbortReasonUntilCleared()
         Dim configuration As New TestConfiguration
         configuration.SetAbortAndClose(New InvalidOperationException("first"), Nothing, "id=1", "Could not load")

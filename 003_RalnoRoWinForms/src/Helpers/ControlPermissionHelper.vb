@@ -20,6 +20,7 @@ Public Class ControlPermissionHelper
   Private _cascadePermissionType As PermissionType = PermissionType.FullAccess
   Private _superFilterPermissionType As PermissionType = PermissionType.FullAccess
   Private _securityGroup As String = Nothing
+  Private _isStateGoverned As Boolean = False
 
   Friend control As IPermissionable
   Friend Property LastPermissionType As PermissionType
@@ -30,9 +31,7 @@ Public Class ControlPermissionHelper
       Dim permissionTypes As New List(Of Integer)
       permissionTypes.Add(Me.ModalPermissionType)
       permissionTypes.Add(Me.RuntimePermissionType)
-      ' A filter is designed to take the user's input: the screens' design names for it (Hidden,
-      ' Read ...) restrict only other controls; its other layers still lock or deny it.
-      If Not control.IsFilter Then permissionTypes.Add(Me.DesignPermissionType)
+      If IsDesignApplied() Then permissionTypes.Add(Me.DesignPermissionType)
       permissionTypes.Add(Me.SecurityPermissionType)
       permissionTypes.Add(Me.AppInstancePermissionType)
       permissionTypes.Add(Me.StatePermissionType)
@@ -82,6 +81,7 @@ Public Class ControlPermissionHelper
     Set(value As PermissionType)
       ' The state layer only ever rises. ResetState is the only way to lower it, and it does not
       ' reapply.
+      _isStateGoverned = True
       If value > _statePermissionType Then
         _statePermissionType = value
       End If
@@ -94,6 +94,7 @@ Public Class ControlPermissionHelper
     End Get
     Set(value As PermissionType)
       _dependencyPermissionType = value
+      _isStateGoverned = True
       control.ApplyPermissionType()
     End Set
   End Property
@@ -183,7 +184,22 @@ Public Class ControlPermissionHelper
 
   Public Sub ResetState()
     _statePermissionType = PermissionType.FullAccess
+    _isStateGoverned = True
   End Sub
+
+  ''' <summary>
+  ''' The design layer marks a display box: it locks a control only while nothing treats it as an
+  ''' input. A filter, a required control (its label's asterisk) and a control that the screen's
+  ''' state or dependency code takes (ResetState, State, Dependency) follow their other layers,
+  ''' which still lock or hide it. A control's hidden design names (Hidden, Deny ...) leave it
+  ''' outside the design layer, shown; only grid columns and tabs are hidden by their design.
+  ''' </summary>
+  Private Function IsDesignApplied() As Boolean
+    If control.IsFilter Then Return False
+    Dim baseControl = TryCast(control, RalnoRo.WinForms.Controls.Base.BaseControl)
+    If baseControl Is Nothing Then Return True
+    Return Not baseControl.IsRequired AndAlso Not _isStateGoverned AndAlso _designPermissionType <> PermissionType.AccessDenied
+  End Function
 
   Public Sub ApplyPermissionType()
     control.ApplyPermissionType()

@@ -93,9 +93,9 @@ Namespace PickListItem_Received.Editor
 				.Height = 23
 			}
 			ItemStockLocationNameTextBox.ControlPermissions.SecurityGroup = "Transfer Lists"
-			' Only the text box sets a design permission type; its label carries the group but not
-			' this type.
-			ItemStockLocationNameTextBox.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadWrite
+			' Only the text box sets a design permission type of Hidden; its label carries the
+			' group but not this type.
+			ItemStockLocationNameTextBox.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.Hidden
 			ItemStockLocationNameTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label() With {
 				.Caption = "Transfer Item: *"
 			}

@@ -149,9 +149,9 @@ Namespace SalesOrder.Editor
             ' IsRequired changes.
             ConsignmentClientIDComboBox = New ComboBox With {.Name = "ConsignmentClientIDComboBox", .IsRequired = True, .Height = 23}
             ConsignmentClientIDComboBox.ControlPermissions.SecurityGroup = "Consignment Order Add"
-            ' The controls get both a security group and a design permission (None: the dialog adds
-            ' an order, so its inputs are shown). Their labels get only the security group.
-            ConsignmentClientIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.None
+            ' The controls get both a security group and a design permission. Their labels get
+            ' only the security group.
+            ConsignmentClientIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Hidden
             ConsignmentClientIDComboBox_Label = New Label With {.Caption = "Consignment Client: *"}
             ConsignmentClientIDComboBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Add"
 
@@ -160,7 +160,7 @@ Namespace SalesOrder.Editor
             ' shows a whole number with no separators.
             ExpectedPalletCountTextBox = New MaskedNumericTextBox(Of Integer) With {.Name = "ExpectedPalletCountTextBox", .MinValue = 0D, .MaxValue = 2000000000D, .MaxLength = 9, .FormatString = "d0", .Height = 23}
             ExpectedPalletCountTextBox.ControlPermissions.SecurityGroup = "Consignment Order Add"
-            ExpectedPalletCountTextBox.ControlPermissions.DesignPermissionType = PermissionType.None
+            ExpectedPalletCountTextBox.ControlPermissions.DesignPermissionType = PermissionType.Hidden
             ' This lock applies only when the app runs as the transfer instance. It is held in
             ' AppInstancePermissionType, apart from the design permission set above. The same rule
             ' is repeated for the chargeable flag and both invoice fields, so a new
@@ -171,38 +171,38 @@ Namespace SalesOrder.Editor
 
             IsChargeableCheckBox = New CheckBox With {.Name = "IsChargeableCheckBox", .Height = 23}
             IsChargeableCheckBox.ControlPermissions.SecurityGroup = "Consignment Order Add"
-            IsChargeableCheckBox.ControlPermissions.DesignPermissionType = PermissionType.None
+            IsChargeableCheckBox.ControlPermissions.DesignPermissionType = PermissionType.Hidden
             If APSV.AppInstance = DBAppInstance.SalesOrderTransfer Then IsChargeableCheckBox.ControlPermissions.AppInstancePermissionType = PermissionType.Locked
             IsChargeableCheckBox_Label = New Label With {.Caption = "Transport Chargeable?:"}
             IsChargeableCheckBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Add"
 
             LocationIDComboBox = New ComboBox With {.Name = "LocationIDComboBox", .Height = 23}
             LocationIDComboBox.ControlPermissions.SecurityGroup = "Consignment Order Add"
-            LocationIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.None
+            LocationIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Hidden
             LocationIDComboBox_Label = New Label With {.Caption = "Delivery Location:"}
             LocationIDComboBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Add"
 
             OriginatorClientIDComboBox = New ComboBox With {.Name = "OriginatorClientIDComboBox", .Height = 23}
             OriginatorClientIDComboBox.ControlPermissions.SecurityGroup = "Consignment Order Add"
-            OriginatorClientIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.None
+            OriginatorClientIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Hidden
             OriginatorClientIDComboBox_Label = New Label With {.Caption = "Originator:"}
             OriginatorClientIDComboBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Add"
 
             RepatriatedFromClientIDComboBox = New ComboBox With {.Name = "RepatriatedFromClientIDComboBox", .Height = 23}
             RepatriatedFromClientIDComboBox.ControlPermissions.SecurityGroup = "Consignment Order Add"
-            RepatriatedFromClientIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.None
+            RepatriatedFromClientIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Hidden
             RepatriatedFromClientIDComboBox_Label = New Label With {.Caption = "Repatriated From Client:"}
             RepatriatedFromClientIDComboBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Add"
 
             SalesOrderTypeIDComboBox = New ComboBox With {.Name = "SalesOrderTypeIDComboBox", .IsRequired = True, .Height = 23}
             SalesOrderTypeIDComboBox.ControlPermissions.SecurityGroup = "Consignment Order Add"
-            SalesOrderTypeIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.None
+            SalesOrderTypeIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Hidden
             SalesOrderTypeIDComboBox_Label = New Label With {.Caption = "Consignment Order Type: *"}
             SalesOrderTypeIDComboBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Add"
 
             ClientInvoiceGroupIDComboBox = New ComboBox With {.Name = "ClientInvoiceGroupIDComboBox", .Height = 23}
             ClientInvoiceGroupIDComboBox.ControlPermissions.SecurityGroup = "Consignment Order Add"
-            ClientInvoiceGroupIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.None
+            ClientInvoiceGroupIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Hidden
             If APSV.AppInstance = DBAppInstance.SalesOrderTransfer Then ClientInvoiceGroupIDComboBox.ControlPermissions.AppInstancePermissionType = PermissionType.Locked
             ClientInvoiceGroupIDComboBox_Label = New Label With {.Caption = "Invoice Group:"}
             ClientInvoiceGroupIDComboBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Add"
@@ -210,14 +210,14 @@ Namespace SalesOrder.Editor
             ' This field keeps IsRequired even when it is locked for the transfer instance.
             ClientInvoiceGroupTypeIDComboBox = New ComboBox With {.Name = "ClientInvoiceGroupTypeIDComboBox", .IsRequired = True, .Height = 23}
             ClientInvoiceGroupTypeIDComboBox.ControlPermissions.SecurityGroup = "Consignment Order Add"
-            ClientInvoiceGroupTypeIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.None
+            ClientInvoiceGroupTypeIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Hidden
             If APSV.AppInstance = DBAppInstance.SalesOrderTransfer Then ClientInvoiceGroupTypeIDComboBox.ControlPermissions.AppInstancePermissionType = PermissionType.Locked
             ClientInvoiceGroupTypeIDComboBox_Label = New Label With {.Caption = "Invoice Requirement: *"}
             ClientInvoiceGroupTypeIDComboBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Add"
 
             CollectionAddressIDComboBox = New ComboBox With {.Name = "CollectionAddressIDComboBox", .Height = 23}
             CollectionAddressIDComboBox.ControlPermissions.SecurityGroup = "Consignment Order Add"
-            CollectionAddressIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.None
+            CollectionAddressIDComboBox.ControlPermissions.DesignPermissionType = PermissionType.Hidden
             CollectionAddressIDComboBox_Label = New Label With {.Caption = "Pickup Address:"}
             CollectionAddressIDComboBox_Label.ControlPermissions.SecurityGroup = "Consignment Order Add"
         End Sub

@@ -67,7 +67,7 @@ Public Class Fields
         Me.StockCageStockLocationNameTextBox.ControlPermissions.SecurityGroup = "Stock Cage Layer Complete"
         ' Only the text boxes are given a design permission type. Save and the labels set only the
         ' group.
-        Me.StockCageStockLocationNameTextBox.ControlPermissions.DesignPermissionType = WinForms.Security.PermissionType.Edit
+        Me.StockCageStockLocationNameTextBox.ControlPermissions.DesignPermissionType = WinForms.Security.PermissionType.View
         StockCageStockLocationNameTextBox_Label = New WinForms.Controls.Labels.Label() With {
             .Caption = "Stock Cage Ref: *"
             }
@@ -77,7 +77,7 @@ Public Class Fields
         tempStockLayerStockLocationNameTextBox.Height = 23
         StockLayerStockLocationNameTextBox = tempStockLayerStockLocationNameTextBox
         Me.StockLayerStockLocationNameTextBox.ControlPermissions.SecurityGroup = "Stock Cage Layer Complete"
-        Me.StockLayerStockLocationNameTextBox.ControlPermissions.DesignPermissionType = WinForms.Security.PermissionType.Edit
+        Me.StockLayerStockLocationNameTextBox.ControlPermissions.DesignPermissionType = WinForms.Security.PermissionType.View
         StockLayerStockLocationNameTextBox_Label = New WinForms.Controls.Labels.Label() With {
             .Caption = "Layer: *"
         }
