@@ -192,9 +192,15 @@ Namespace Telerik.WinControls.UI.Docking
             End Get
             Set(value As String)
                 MyBase.Text = value
-                If Page IsNot Nothing Then Page.Text = value
+                If Page IsNot Nothing Then Page.Text = TabCaption(value)
             End Set
         End Property
+
+        ''' <summary>A title is no mnemonic: its '&amp;' shows as itself on the tab (the TabControl
+        ''' takes a single '&amp;' as an access key's underline).</summary>
+        Friend Shared Function TabCaption(text As String) As String
+            Return text?.Replace("&", "&&")
+        End Function
 
         ''' <summary>Never floats in the stand-in, so there is no floating window.</summary>
         Public ReadOnly Property FloatingParent As FloatingWindow
@@ -366,7 +372,7 @@ Namespace Telerik.WinControls.UI.Docking
 
         Public Sub AddDocument(window As DockWindow)
             If _windows.Contains(window) Then Exit Sub
-            Dim page As New TabPage(window.Text) With {.Padding = Padding.Empty}
+            Dim page As New TabPage(DockWindow.TabCaption(window.Text)) With {.Padding = Padding.Empty}
             window.Page = page
             window.DockManager = Me
             window.Dock = DockStyle.Fill
