@@ -131,6 +131,10 @@ Public Class OrdersTests
     Dim order = NewOrder(_db, "Destruction client")
     Dim cage = "DC-" & order.SalesOrderID
     CheckIn(dal, order.SalesOrderID, cage, "DES-1", "DES-2")
+    ' The Destruction Approval screen's list, with the parameters its Silo sends.
+    Dim approvable = dal.SalesOrderLine_DestructionApprovalList.Get(SalesOrderID:=order.SalesOrderID, OriginatorClientID:=Nothing)
+    Assert.True(approvable.Success, approvable.ExtendedErrorMessage)
+    Assert.Equal(2, approvable.Data.Rows.Count)
 
     Dim approved = dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today)
     Assert.True(approved.Success, approved.ErrorMessage)

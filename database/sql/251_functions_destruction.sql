@@ -126,7 +126,7 @@ CREATE FUNCTION dbo.usp_GetSalesOrderLine_DestructionApprovalList(AssetModelID i
         SalesOrderID integer DEFAULT NULL, ManufacturerID integer DEFAULT NULL, LocationID integer DEFAULT NULL,
         FilterAssetMatchTypeID integer DEFAULT NULL, StockCageStockLocationName text DEFAULT NULL,
         ServiceContractID integer DEFAULT NULL, DestructionApprovedDate date DEFAULT NULL,
-        HandlingUnitStockLocationName text DEFAULT NULL, SalesOrderLineID integer DEFAULT NULL,
+        HandlingUnitStockLocationName text DEFAULT NULL, OriginatorClientID integer DEFAULT NULL,
         CriticalFailureCategoryID integer DEFAULT NULL, CompositeOwnerClientID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_destructionapprovallist_row" LANGUAGE sql STABLE AS $$
     SELECT t.assetid, t.assetmodelid, t.assetserialno, t.assetstatusid,
@@ -143,7 +143,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_destructionapprovallist_row" LANGUAGE s
            (SELECT x.failurecategoryname FROM dbo.failurecategory x WHERE x.failurecategoryid = t.criticalfailurecategoryid),
            t.stocklayerstocklocationfullname, t.compositeownerclientid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.compositeownerclientid)
-    FROM dbo.SalesOrderLine_DestructionApprovable($1, $2, $3, $4, $5, $6, $7, $8, $9, $10, $11, $13, $14, $15, $16) t
+    FROM dbo.SalesOrderLine_DestructionApprovable($1, $2, $3, $4, $5, $6, $7, $8, $9, $10, $11, $13, NULL, $15, $16) t
+    WHERE $14 IS NULL OR t.originatorclientid = $14
     ORDER BY t.salesorderlineid
 $$;
 
