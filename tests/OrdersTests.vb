@@ -167,6 +167,8 @@ Public Class OrdersTests
     ' A stock cage as the Stock Cages screen makes it, named C<id>.
     Dim cage = "C" & CInt(Scalar(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID) VALUES (3) RETURNING StockLocationID"))
     CheckIn(dal, order.SalesOrderID, cage, "DSP-1", "DSP-2")
+    ' The Dispatch Order screen's pick priorities (Enums.DispatchOrderPriority).
+    Assert.Equal({"High", "Medium", "Low"}, dal.DispatchOrderPriority.Get().Data.AsEnumerable().Select(Function(r) r.Field(Of String)("PriorityName")))
     Dim saved = dal.DispatchOrder.Save(Nothing, order.ClientID, Nothing, Nothing, order.ClientID, Nothing, Nothing, False, Nothing, False, Nothing)
     Assert.True(saved.Success, saved.ErrorMessage)
     Dim dispatchOrderId = CInt(saved.ReturnValue)

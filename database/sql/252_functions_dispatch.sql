@@ -6,6 +6,11 @@
 -- dispatch approved status 4) and completes the orders. DispatchOrder_CalcTotals counts an order's totals from
 -- its lines and import rows. 210_functions_silos.sql leaves these procedures to this file.
 
+-- The pick priorities the code names (Enums.DispatchOrderPriority); 205 passes their table by (its name column
+-- is PriorityName).
+INSERT INTO dbo.dispatchorderpriority (dispatchorderpriorityid, priorityname) VALUES (1, 'High'), (2, 'Medium'), (3, 'Low')
+ON CONFLICT (dispatchorderpriorityid) DO NOTHING;
+
 ALTER TABLE dbo.dispatchorderimport
     ADD COLUMN IF NOT EXISTS "RowNo" integer,
     ADD COLUMN IF NOT EXISTS "AssetSerialNo" varchar(25),
