@@ -176,6 +176,9 @@ Public Class OrdersTests
       Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
     Next
 
+    ' Made available to pick, the order's cage is on Stock Cages for Picking.
+    Assert.True(dal.DispatchOrder_AvailableToProcess.Execute(dispatchOrderId, False).Success)
+    Assert.Contains(cage, dal.DispatchOrderStockLocation_StockCageFullList.Get().Data.AsEnumerable().Select(Function(r) r.Field(Of String)("StockCageStockLocationName")))
     Dim cageRow = dal.DispatchOrder_StockCageValidate.Get(dispatchOrderId, cage).Data.Rows(0)
     Assert.True(cageRow.Field(Of Boolean)("IsWholeStockCage"))
     Dim picked = dal.StockLocation_EmptyStockCage.Execute(cageRow.Field(Of Integer?)("StockCageStockLocationID"), dispatchOrderId)

@@ -3938,26 +3938,6 @@ RETURNS SETOF dbo."usp_getdispatchorderstocklocation_list_row" LANGUAGE sql STAB
 $$;
 
 -- Silos/DispatchOrderStockLocation_StockCageFullList
-CREATE TYPE dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" AS ("availabletoprocessdate" date, "handlingunitstocklocationname" text, "locationid" integer, "locationname" text, "priorityname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocklocationstocklocationname" text, "totalassetcount" integer, "dispatchorderpriorityid" integer, "dispatchordercount" integer, "trafficlightid" integer, "alldispatchorderassetcount" integer, "stocklocationstocklocationid" integer);
-CREATE FUNCTION dbo."usp_getdispatchorderstocklocation_stockcagefulllist"("handlingunitstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "dispatchorderpriorityid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."availabletoprocessdate",
-           t."handlingunitstocklocationname",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."priorityname",
-           t."stockcagestocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."totalassetcount",
-           t."dispatchorderpriorityid",
-           t."dispatchordercount",
-           t."trafficlightid",
-           t."alldispatchorderassetcount",
-           t."stocklocationstocklocationid"
-    FROM dbo."dispatchorderstocklocation" t
-    ORDER BY t."dispatchorderstocklocationid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- DispatchOrderType

@@ -257,6 +257,31 @@ RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagelist_row" LANGUAGE
     ORDER BY c.cage
 $$;
 
+-- Stock Cages for Picking (menu): each cage holding assets still to pick (dispatch approved status 1) of the
+-- orders made available to pick, with how many orders and assets, the highest priority and the earliest date.
+CREATE TYPE dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" AS ("availabletoprocessdate" date, "handlingunitstocklocationname" text, "locationid" integer, "locationname" text, "priorityname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocklocationstocklocationname" text, "totalassetcount" integer, "dispatchorderpriorityid" integer, "dispatchordercount" integer, "trafficlightid" integer, "alldispatchorderassetcount" integer, "stocklocationstocklocationid" integer);
+CREATE FUNCTION dbo.usp_GetDispatchOrderStockLocation_StockCageFullList(HandlingUnitStockLocationName text DEFAULT NULL,
+        LocationID integer DEFAULT NULL, StockCageStockLocationName text DEFAULT NULL,
+        DispatchOrderPriorityID integer DEFAULT NULL, StockLocationStockLocationID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" LANGUAGE sql STABLE AS $$
+    SELECT min(o.availabletoprocessdatetime)::date, max(l.handlingunitstocklocationname), max(l.locationid),
+           (SELECT x.locationname FROM dbo.location x WHERE x.locationid = max(l.locationid)),
+           (SELECT x.priorityname FROM dbo.dispatchorderpriority x WHERE x.dispatchorderpriorityid = min(o.dispatchorderpriorityid)),
+           dbo.StockCage_ID(dbo.SalesOrderLine_StockCageName(l)), dbo.SalesOrderLine_StockCageName(l),
+           max(l.stocklocationstocklocationname), count(*)::int, min(o.dispatchorderpriorityid),
+           count(DISTINCT o.dispatchorderid)::int, 1, count(*)::int,
+           (SELECT min(s.stocklocationid) FROM dbo.stocklocation s WHERE s.stocklocationname = max(l.stocklocationstocklocationname))
+    FROM dbo.salesorderline l JOIN dbo.dispatchorder o ON o.dispatchorderid = l.dispatchorderid
+    WHERE l.dispatchapprovedstatusid = 1 AND o.isavailabletoprocess AND dbo.SalesOrderLine_IsInStock(l)
+      AND ($1 IS NULL OR upper(l.handlingunitstocklocationname) = upper($1))
+      AND ($2 IS NULL OR l.locationid = $2)
+      AND ($3 IS NULL OR upper(dbo.SalesOrderLine_StockCageName(l)) = upper($3))
+      AND ($4 IS NULL OR o.dispatchorderpriorityid = $4)
+      AND ($5 IS NULL OR l.stocklocationstocklocationname = (SELECT s.stocklocationname FROM dbo.stocklocation s WHERE s.stocklocationid = $5))
+    GROUP BY dbo.SalesOrderLine_StockCageName(l)
+    ORDER BY 10, 1, 7
+$$;
+
 -- The stock layers of a cage with the order's assets in them.
 CREATE TYPE dbo."usp_getdispatchorderstocklocation_layerlist_row" AS ("dispatchorderid" integer, "isnotempty" boolean, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocklayerstocklocationid" integer, "trafficlightid" integer, "stocklocationno" text, "currentdispatchorderassetcount" integer, "anotherdispatchorderassetcount" integer, "nodispatchorderassetcount" integer, "totalassetcount" integer, "stocklocationstatusname" text);
 CREATE FUNCTION dbo.usp_GetDispatchOrderStockLocation_LayerList(DispatchOrderID integer DEFAULT NULL, StockCageStockLocationName text DEFAULT NULL)
