@@ -131,6 +131,10 @@ Public Class OrdersTests
     Dim order = NewOrder(_db, "Destruction client")
     Dim cage = "DC-" & order.SalesOrderID
     CheckIn(dal, order.SalesOrderID, cage, "DES-1", "DES-2")
+    ' The Destruction Approval screen's list, with the parameters its Silo sends.
+    Dim approvable = dal.SalesOrderLine_DestructionApprovalList.Get(SalesOrderID:=order.SalesOrderID, OriginatorClientID:=Nothing)
+    Assert.True(approvable.Success, approvable.ExtendedErrorMessage)
+    Assert.Equal(2, approvable.Data.Rows.Count)
 
     Dim approved = dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today)
     Assert.True(approved.Success, approved.ErrorMessage)
@@ -163,6 +167,8 @@ Public Class OrdersTests
     ' A stock cage as the Stock Cages screen makes it, named C<id>.
     Dim cage = "C" & CInt(Scalar(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID) VALUES (3) RETURNING StockLocationID"))
     CheckIn(dal, order.SalesOrderID, cage, "DSP-1", "DSP-2")
+    ' The Dispatch Order screen's pick priorities (Enums.DispatchOrderPriority).
+    Assert.Equal({"High", "Medium", "Low"}, dal.DispatchOrderPriority.Get().Data.AsEnumerable().Select(Function(r) r.Field(Of String)("PriorityName")))
     Dim saved = dal.DispatchOrder.Save(Nothing, order.ClientID, Nothing, Nothing, order.ClientID, Nothing, Nothing, False, Nothing, False, Nothing)
     Assert.True(saved.Success, saved.ErrorMessage)
     Dim dispatchOrderId = CInt(saved.ReturnValue)
@@ -170,6 +176,9 @@ Public Class OrdersTests
       Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
     Next
 
+    ' Made available to pick, the order's cage is on Stock Cages for Picking.
+    Assert.True(dal.DispatchOrder_AvailableToProcess.Execute(dispatchOrderId, False).Success)
+    Assert.Contains(cage, dal.DispatchOrderStockLocation_StockCageFullList.Get().Data.AsEnumerable().Select(Function(r) r.Field(Of String)("StockCageStockLocationName")))
     Dim cageRow = dal.DispatchOrder_StockCageValidate.Get(dispatchOrderId, cage).Data.Rows(0)
     Assert.True(cageRow.Field(Of Boolean)("IsWholeStockCage"))
     Dim picked = dal.StockLocation_EmptyStockCage.Execute(cageRow.Field(Of Integer?)("StockCageStockLocationID"), dispatchOrderId)
