@@ -10,7 +10,8 @@ dotnet build GALROREN.slnx -nologo -v q || exit 1
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 log=$(mktemp)
 if [ -z "${DISPLAY:-}" ]; then x="xvfb-run -a"; else x=""; fi
-$x mono "$runner" tests/bin/Debug/net48/GALROREN.Tests.dll -noshadow -parallel none 2>&1 | tee "$log"
+# a run that hangs (a UI test left a message box open) is ended after ten minutes
+$x timeout -k 10 600 mono "$runner" tests/bin/Debug/net48/GALROREN.Tests.dll -noshadow -parallel none 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}
 total=$(sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$log" | tail -1)
 read -r t e f s <<<"${total:-0 1 0 0}"
