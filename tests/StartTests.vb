@@ -64,6 +64,8 @@ Public Class StartTests
                          Return True
                        End Function)
       WaitUntil(Function() OnUI(Of Boolean)(dialog, Function() Application.OpenForms.Cast(Of Form)().All(Function(f) f IsNot messageBox)), "the message box to close")
+      ' The screen clears the refused password once its message box has closed.
+      WaitUntil(Function() OnUI(Of Boolean)(dialog, Function() String.IsNullOrEmpty(CStr(fields.PasswordTextBox.Value))), "the refused password to be cleared")
       Assert.Same(dialog, App.MainForm.CurrentDialog)
       Assert.True(OnUI(Of Boolean)(dialog, Function() dialog.Visible))
       Assert.False(WFSV.IsUserLoggedIn)
