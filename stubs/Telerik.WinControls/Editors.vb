@@ -100,7 +100,7 @@ Namespace Telerik.WinControls.UI
             _textBox = textBox
         End Sub
 
-        Private Function Parts() As List(Of Tuple(Of Integer, Integer))
+        Friend Function Parts() As List(Of Tuple(Of Integer, Integer))
             Dim result As New List(Of Tuple(Of Integer, Integer))
             Dim text = _textBox.Text
             Dim i = 0
@@ -655,7 +655,6 @@ Namespace Telerik.WinControls.UI
             RootElement.AddChild(DateTimePickerElement)
             AddHandler _arrowButton.Click, AddressOf ArrowButton_Click
             AddHandler InnerTextBox.Leave, Sub(s, e) ParseText()
-            AddHandler InnerTextBox.KeyDown, Sub(s, e) If e.KeyCode = Keys.Enter Then ParseText()
             AddHandler DateTimePickerElement.GetCurrentBehavior().Calendar.MonthCalendar.DateSelected, AddressOf Calendar_DateSelected
         End Sub
 
@@ -751,6 +750,68 @@ Namespace Telerik.WinControls.UI
             Else
                 ShowValue()
             End If
+        End Sub
+
+        ' Typing goes over the shown date as in a mask: digits fill the part under the caret (an empty picker
+        ' starts from today), a separator moves to the next part; a full part or a move takes the date when it reads.
+        Private _typedPart As Integer = -1
+        Private _typed As String = ""
+
+        Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
+            If e.KeyCode = Keys.Enter Then ParseText()
+            Dim wasEmpty = Not _value.HasValue
+            MyBase.OnKeyDown(e)
+            ' a key that gave an empty picker its date counts as typed in its first part (a 1 then a 5 is the 15th)
+            If wasEmpty AndAlso _value.HasValue AndAlso e.SuppressKeyPress Then
+                Dim parts = Provider.Parts()
+                _typedPart = 0
+                _typed = If(parts.Count = 0, "", InnerTextBox.Text.Substring(parts(0).Item1, parts(0).Item2).TrimStart("0"c))
+                SelectPart(0)
+            End If
+        End Sub
+
+        Protected Overrides Sub OnKeyPress(e As KeyPressEventArgs)
+            MyBase.OnKeyPress(e)
+            If e.Handled OrElse [ReadOnly] OrElse Char.IsControl(e.KeyChar) Then Exit Sub
+            e.Handled = True
+            If Not _value.HasValue AndAlso (InnerTextBox.Text.Trim() = "" OrElse InnerTextBox.Text = NullText) Then
+                If Not Char.IsDigit(e.KeyChar) Then Exit Sub
+                InnerTextBox.Text = Date.Today.ToString(EffectiveFormat)
+                _typedPart = -1
+            End If
+            Dim parts = Provider.Parts()
+            Dim index = Math.Max(0, parts.FindLastIndex(Function(p) p.Item1 <= InnerTextBox.SelectionStart))
+            If index >= parts.Count Then Exit Sub
+            If index <> _typedPart Then _typed = ""
+            _typedPart = index
+            If Char.IsDigit(e.KeyChar) Then
+                Dim part = parts(index)
+                _typed = If(_typed.Length >= part.Item2, "", _typed) & e.KeyChar
+                InnerTextBox.Text = InnerTextBox.Text.Remove(part.Item1, part.Item2).Insert(part.Item1, _typed.PadLeft(part.Item2, "0"c))
+                If _typed.Length = part.Item2 Then TakeTypedDate()
+            ElseIf Not Char.IsLetter(e.KeyChar) AndAlso index + 1 < parts.Count Then
+                TakeTypedDate()
+                _typedPart = index + 1
+                _typed = ""
+            End If
+            SelectPart(_typedPart)
+        End Sub
+
+        Private ReadOnly Property Provider As MaskDateTimeProvider
+            Get
+                Return DirectCast(DateTimePickerElement.TextBoxElement.Provider, MaskDateTimeProvider)
+            End Get
+        End Property
+
+        Private Sub SelectPart(index As Integer)
+            Dim parts = Provider.Parts()
+            If index >= 0 AndAlso index < parts.Count Then InnerTextBox.Select(parts(index).Item1, parts(index).Item2)
+        End Sub
+
+        Private Sub TakeTypedDate()
+            Dim parsed As Date
+            If Date.TryParseExact(InnerTextBox.Text.Trim(), EffectiveFormat, CultureInfo.CurrentCulture, DateTimeStyles.None, parsed) AndAlso
+               parsed >= MinDate AndAlso parsed <= MaxDate Then NullableValue = parsed
         End Sub
 
         Private Sub ArrowButton_Click(sender As Object, e As EventArgs)

@@ -135,7 +135,7 @@ Public Class Configuration
 
         ' With no "Assets" permission the method returns before any collaborator is created, so
         ' the fields, binder and logic stay Nothing.
-        If (WFSV.CurrentUser.SecurityContext.GetPermissionType("Assets", False) = RalnoRo.WinForms.Security.PermissionType.None) Then
+        If (WFSV.CurrentUser.SecurityContext.GetPermissionType("Assets", False) = RalnoRo.WinForms.Security.PermissionType.AccessDenied) Then
             AccessDenied($"User has Access Denied permission for {"Assets"} Security Group",
                         "You do not have permission to access to this screen",
                         "Initialise")
