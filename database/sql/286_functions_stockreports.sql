@@ -144,6 +144,25 @@ RETURNS SETOF dbo."usp_getassetstorage_summarylist_row" LANGUAGE sql STABLE AS $
     ORDER BY 10, 5, 2
 $$;
 
+-- The two CSV exports of the report (CSVReportHelper.ExportAssetStorage and _Summary): the same rows as its grids.
+CREATE TYPE dbo."usp_getassetstorage_reportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "salesorderno" integer, "servicecontractname" text, "storagedaycount" integer, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text);
+CREATE FUNCTION dbo.usp_GetAssetStorage_ReportList(FromDate date DEFAULT NULL, ToDate date DEFAULT NULL, AssetModelID integer DEFAULT NULL,
+        AssetTypeID integer DEFAULT NULL, ConsignmentClientID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetstorage_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT assetmodelid, assetmodelname, assetserialno, assetstatusname, assettypeid, assettypename, checkedindatetime, consignmentclientid,
+           consignmentclientname, salesorderno, servicecontractname, storagedaycount, stocklayerstocklocationfullname, criticalfailurecategoryname
+    FROM dbo.usp_GetAssetStorage_List($1, $2, $3, $4, $5)
+$$;
+
+CREATE TYPE dbo."usp_getassetstorage_summary_reportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "servicecontractname" text, "totalassetcount" integer, "totalstoragedaycount" integer, "stockcagestocklocationname" text, "criticalfailurecategoryname" text);
+CREATE FUNCTION dbo.usp_GetAssetStorage_Summary_ReportList(FromDate date DEFAULT NULL, ToDate date DEFAULT NULL, AssetModelID integer DEFAULT NULL,
+        AssetTypeID integer DEFAULT NULL, ConsignmentClientID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getassetstorage_summary_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT assetmodelid, assetmodelname, assetstatusname, assettypeid, assettypename, consignmentclientid, consignmentclientname,
+           servicecontractname, totalassetcount, totalstoragedaycount, stockcagestocklocationname, criticalfailurecategoryname
+    FROM dbo.usp_GetAssetStorage_SummaryList($1, $2, $3, $4, $5)
+$$;
+
 -- The warehouse stock locations of a location, with what stands in them.
 CREATE TYPE dbo."usp_getstocklocation_summary_row" AS ("assetcount" integer, "deliverypalletcount" integer, "dispatchpalletcount" integer, "handlingunitcount" integer, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "hasasset" boolean, "hasnoasset" boolean, "stockcagenohandlingunitcount" integer);
 CREATE FUNCTION dbo.usp_GetStockLocation_Summary(LocationID integer DEFAULT NULL, HasAsset boolean DEFAULT NULL, HasNoAsset boolean DEFAULT NULL)
