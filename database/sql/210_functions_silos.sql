@@ -8142,25 +8142,6 @@ BEGIN
     INSERT INTO dbo."stocklocation" DEFAULT VALUES;
 END $$;
 
--- Silos/StockLocation_ItemReportList
-CREATE TYPE dbo."usp_getstocklocation_itemreportlist_row" AS ("assetcount" integer, "hasasset" boolean, "hasnoasset" boolean, "itemstocklocationid" integer, "itemstocklocationname" text, "locationid" integer, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "stocklocationtypeid" integer, "stocklocationtypename" text);
-CREATE FUNCTION dbo."usp_getstocklocation_itemreportlist"("hasasset" boolean DEFAULT NULL, "hasnoasset" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "stocklocationtypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_itemreportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetcount",
-           t."hasasset",
-           t."hasnoasset",
-           t."itemstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
-           t."locationid",
-           t."stocklocationstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."stocklocationtypeid",
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid")
-    FROM dbo."stocklocation" t
-    WHERE ($3 IS NULL OR t."locationid" = $3)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_StockCageCount
 CREATE TYPE dbo."usp_getstocklocation_stockcagecount_row" AS ("locationid" integer, "stockcagecount" integer, "stockcageservicecontractid" integer, "isstockcageforeignasset" boolean, "consignmentclientid" integer, "isinternal" boolean, "stockcageassetmodelid" integer, "stockcageassetstatusid" integer, "stockcagefailurecategoryid" integer, "stockcagemodelgroupid" integer, "assettypeid" integer, "isstockcagerepatriation" boolean, "stockcageownerclientid" integer, "stockcagereturnreasonid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_stockcagecount"("locationid" integer DEFAULT NULL, "stockcageservicecontractid" integer DEFAULT NULL, "isstockcageforeignasset" boolean DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "stockcageassetmodelid" integer DEFAULT NULL, "stockcageassetstatusid" integer DEFAULT NULL, "stockcagefailurecategoryid" integer DEFAULT NULL, "stockcagemodelgroupid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "isstockcagerepatriation" boolean DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stockcagereturnreasonid" integer DEFAULT NULL)

@@ -196,3 +196,13 @@ RETURNS SETOF dbo."usp_getstocklocation_itemlist_row" LANGUAGE sql STABLE AS $$
     WHERE (NOT coalesce($1, false) OR v.assets > 0) AND (NOT coalesce($4, false) OR v.assets = 0)
     ORDER BY v.parentid, v.stocklocationname
 $$;
+
+-- The Warehouse Stock Locations tab's export (Reports.StockLocation_Item.Excel): the rows of its grid.
+CREATE TYPE dbo."usp_getstocklocation_itemreportlist_row" AS ("assetcount" integer, "hasasset" boolean, "hasnoasset" boolean, "itemstocklocationid" integer, "itemstocklocationname" text, "locationid" integer, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "stocklocationtypeid" integer, "stocklocationtypename" text);
+CREATE FUNCTION dbo.usp_GetStockLocation_ItemReportList(HasAsset boolean DEFAULT NULL, HasNoAsset boolean DEFAULT NULL, LocationID integer DEFAULT NULL,
+        StockLocationStockLocationID integer DEFAULT NULL, StockLocationTypeID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getstocklocation_itemreportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT assetcount, hasasset, hasnoasset, itemstocklocationid, itemstocklocationname, locationid, stocklocationstocklocationid,
+           stocklocationstocklocationname, stocklocationtypeid, stocklocationtypename
+    FROM dbo.usp_GetStockLocation_ItemList($1, $4, $5, $2, $3)
+$$;
