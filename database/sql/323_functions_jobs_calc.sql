@@ -86,7 +86,7 @@ BEGIN
         AssetCount, HasAsset, DestructionApprovedPercent, DispatchApprovedPercent, OtherStatusPercent, ProcessingCompletePercent,
         IsAllDestructionApproved, IsAllDispatchApproved, HasMixedStatus, IsStockCage, IsHandlingUnit, CompositeLastProcessedDate,
         LastOpenStocktakeID, LastOpenStocktakeRef, IsOnOpenStocktake, IsNotOnOpenStocktake)
-    SELECT s.StockLocationID, coalesce(s.StockCageStockLocationName, s.StockLocationNoText, s.StockLocationID::text), s.LocationID,
+    SELECT s.StockLocationID, dbo.stocklocation_fullname(s.StockLocationID), s.LocationID,
            (SELECT l.LocationName FROM dbo.Location l WHERE l.LocationID = s.LocationID), s.ParentStockLocationID,
            (SELECT p.StockLocationNoText FROM dbo.StockLocation p WHERE p.StockLocationID = s.ParentStockLocationID),
            a.clientid, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = a.clientid),
