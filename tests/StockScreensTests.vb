@@ -1,15 +1,23 @@
-' Uncaged assets, the warehouse stock location summary, the asset storage report and pre-check-in packets
-' (issue 17) through the Silos their screens call, against the program's own database (DatabaseFixture).
+' Uncaged assets and their move dialog, the warehouse stock location summary, the asset storage report (its typed dates,
+' its CSV) and pre-check-in packets (issue 17) through the screens and the Silos they call, against the database.
 Imports GALROREN.Common.DAL
 Imports Xunit
 
 <Collection("database")>
 Public Class StockScreensTests
+  Implements IDisposable
 
   Private ReadOnly _db As DatabaseFixture
 
+  ''' <summary>The screens are built for the signed-in user (its name in their headers, its rights).</summary>
   Public Sub New(db As DatabaseFixture)
     _db = db
+    RalnoRo.WinForms.Settings.WFSV.CurrentUser = New RalnoRo.WinForms.Security.DBUser With {.DisplayName = "Test", .UserRole = "Admin",
+      .SecurityContext = New RalnoRo.WinForms.Security.SecurityContext(OpenDal(db).DBUserPermission.Get(DatabaseFixture.User).Data)}
+  End Sub
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    RalnoRo.WinForms.Settings.WFSV.CurrentUser = Nothing
   End Sub
 
   ''' <summary>
@@ -26,7 +34,10 @@ Public Class StockScreensTests
     RunSql(_db, "UPDATE dbo.StockLocation SET StockLocationNoText = 'C' || StockLocationID WHERE StockLocationID = @p0", cage)
     Dim client = NewClient(_db, "Stock client")
     Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
-    CheckInOrder(_db, dal, client, locationId, "C" & cage, "CAGED-" & tag)
+    RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, ParentStockLocationID, StockLocationNo, IsActive) VALUES (4, @p0, @p1, 1, true)", locationId, cage)
+    Dim order = CheckInOrder(_db, dal, client, locationId, "C" & cage, "CAGED-" & tag)
+    RunSql(_db, "UPDATE dbo.SalesOrderLine SET StockLayerStockLocationName = '1' WHERE SalesOrderID = @p0", order)
+    Assert.True(dal.SalesOrder_CalcTotals.Execute(order, Nothing, Nothing, Nothing, False, Nothing).Success)
     CheckInOrder(_db, dal, client, locationId, Nothing, "LOOSE-" & tag)
 
     Dim uncaged = dal.Asset_MissingStockLocationID.Get(ConsignmentClientID:=client, LastProcessedDateFrom:=Date.Today.AddDays(-1), LastProcessedDateTo:=Date.Today)
@@ -36,8 +47,13 @@ Public Class StockScreensTests
     Assert.Equal(1, summary.Data.Rows.Cast(Of DataRow)().Single().Field(Of Integer)(Silos.StockLocation_Summary.Fields.ASSETCOUNT))
 
     Dim lineId = uncaged.Data.Rows(0).Field(Of Integer)(Silos.Asset_MissingStockLocationID.Fields.SALESORDERLINEID)
+    Dim dialog As New GALROREN.Main.Screens.SalesOrderLine_StockLayerStockLocationID.Editor.Configuration()
+    dialog.Initialise(New GALROREN.Main.Screens.SalesOrderLine_StockLayerStockLocationID.Editor.SpawnParameters With {.SalesOrderLineID = lineId})
+    Assert.False(dialog.IsAbortAndClose, dialog.AbortErrorMessage)
+    Assert.False(dal.SalesOrderLine_StockLayerStockLocationID.Execute(lineId, "C" & cage, "9").Success)
     Dim moved = dal.SalesOrderLine_StockLayerStockLocationID.Execute(lineId, "C" & cage, "1")
     Assert.True(moved.Success, moved.ErrorMessage)
+    Assert.Equal(cage, CInt(RunSql(_db, "SELECT StockCageStockLocationID FROM dbo.Asset WHERE AssetSerialNo = @p0 AND IsInStock", "LOOSE-" & tag)))
 
     dal.ExpireAllCache()
     Threading.Thread.Sleep(1)
@@ -53,6 +69,13 @@ Public Class StockScreensTests
     Assert.Equal(2, cageRow.Field(Of Integer)(Silos.AssetStorage_SummaryList.Fields.TOTALASSETCOUNT))
     Assert.Equal(2, cageRow.Field(Of Integer)(Silos.AssetStorage_SummaryList.Fields.TOTALSTORAGEDAYCOUNT))
     Assert.Equal(cage, cageRow.Field(Of Integer?)(Silos.AssetStorage_SummaryList.Fields.STOCKCAGESTOCKLOCATIONID))
+    Dim csv = GALROREN.Common.Helpers.CSVReportHelper.ExportAssetStorage(Date.Today.AddDays(-7), Date.Today, client)
+    Assert.False(csv.IsCriticalError, csv.CriticalErrorMessage)
+    Dim text = IO.File.ReadAllText(csv.Information)
+    Assert.Contains("CAGED-" & tag, text)
+    Assert.Contains("LOOSE-" & tag, text)
+    Dim items = dal.StockLocation_ItemReportList.Get(False, False, locationId)
+    Assert.Equal(2, items.Data.Rows.Cast(Of DataRow)().Single().Field(Of Integer)(Silos.StockLocation_ItemReportList.Fields.ASSETCOUNT))
   End Sub
 
   ''' <summary>A packet saved with two items (the editors' procedures) lists both items under the packet for its client only.</summary>
@@ -93,5 +116,31 @@ Public Class StockScreensTests
     Assert.Equal(1, row.Field(Of Integer)(Silos.CalcStockLocation_StockAnalysis.Fields.ASSETCOUNT))
     Assert.Equal(1D, Convert.ToDecimal(row(Silos.CalcStockLocation_StockAnalysis.Fields.OTHERSTATUSPERCENT)))
   End Sub
+
+  ''' <summary>Dates typed into the report screens' date pickers (Asset Storage Report's From and To Date) are their values.</summary>
+  <Fact>
+  Public Sub TypedDatesAreTheFiltersValues()
+    Dim fields As New GALROREN.Main.Screens.AssetStorage_Report.Details.Fields(New GALROREN.Main.Screens.AssetStorage_Report.Details.Configuration())
+    TypeInto(fields.FromDateFilterDatePicker, "15/11/2026")
+    TypeInto(fields.ToDateFilterDatePicker, "01/12/2026")
+    Assert.Equal(New Date?(New Date(2026, 11, 15)), fields.FromDateFilterDatePicker.Value)
+    Assert.Equal(New Date?(New Date(2026, 12, 1)), fields.ToDateFilterDatePicker.Value)
+  End Sub
+
+  ''' <summary>Each character as the keyboard gives it to the picker's text box: its key down, then (unless suppressed) its key press.</summary>
+  Private Shared Sub TypeInto(picker As System.Windows.Forms.Control, text As String)
+    Dim box = AllControls(picker).OfType(Of System.Windows.Forms.TextBox)().Single()
+    Dim raise = Sub(name As String, e As EventArgs) GetType(System.Windows.Forms.Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(box, {e})
+    For Each c In text
+      Dim down As New System.Windows.Forms.KeyEventArgs(If(Char.IsDigit(c), System.Windows.Forms.Keys.D0 + (AscW(c) - AscW("0"c)), System.Windows.Forms.Keys.Divide))
+      raise("OnKeyDown", down)
+      If Not down.SuppressKeyPress Then raise("OnKeyPress", New System.Windows.Forms.KeyPressEventArgs(c))
+    Next
+    raise("OnLeave", EventArgs.Empty)
+  End Sub
+
+  Private Shared Function AllControls(parent As System.Windows.Forms.Control) As IEnumerable(Of System.Windows.Forms.Control)
+    Return parent.Controls.Cast(Of System.Windows.Forms.Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+  End Function
 
 End Class
