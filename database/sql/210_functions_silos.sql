@@ -1070,48 +1070,6 @@ BEGIN
     DELETE FROM dbo."assetstorage" t WHERE t."assetstorageid" = $1;
 END $$;
 
--- Silos/AssetStorage_ReportList
-CREATE TYPE dbo."usp_getassetstorage_reportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "salesorderno" integer, "servicecontractname" text, "storagedaycount" integer, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text);
-CREATE FUNCTION dbo."usp_getassetstorage_reportlist"("fromdate" date DEFAULT NULL, "todate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetstorage_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           t."assetstatusname",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."checkedindatetime",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."salesorderno",
-           t."servicecontractname",
-           t."storagedaycount",
-           t."stocklayerstocklocationfullname",
-           t."criticalfailurecategoryname"
-    FROM dbo."assetstorage" t
-    ORDER BY t."assetstorageid"
-$$;
-
--- Silos/AssetStorage_Summary_ReportList
-CREATE TYPE dbo."usp_getassetstorage_summary_reportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "servicecontractname" text, "totalassetcount" integer, "totalstoragedaycount" integer, "stockcagestocklocationname" text, "criticalfailurecategoryname" text);
-CREATE FUNCTION dbo."usp_getassetstorage_summary_reportlist"("fromdate" date DEFAULT NULL, "todate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetstorage_summary_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetstatusname",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."servicecontractname",
-           t."totalassetcount",
-           t."totalstoragedaycount",
-           t."stockcagestocklocationname",
-           t."criticalfailurecategoryname"
-    FROM dbo."assetstorage" t
-    ORDER BY t."assetstorageid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetType
 -- ----------------------------------------------------------------------------------------------------
@@ -7018,69 +6976,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_simplelist_row" LANGUAGE sql STABLE AS 
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_StockLayerStockLocationEditor
-CREATE TYPE dbo."usp_getsalesorderline_stocklayerstocklocationeditor_row" AS ("assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "deliverypalletstocklocationid" integer, "deliverypalletstocklocationname" text, "isnoofcapsreq" boolean, "noofcaps" integer, "salesorderlineid" integer, "servicecontractfullname" text, "trafficlightid" integer, "consignmentclientname" text, "assetid" integer, "hascheckinphoto" boolean, "dispatchorderid" integer, "hasdispatchorderid" integer, "criticalfailurecategoryname" text, "isconveyor" boolean, "isdispatchlayer" boolean, "stocklocationfullname" text, "parentstocklocationfullname" text, "modelgroupname" text, "compositeownerclientname" text, "returnreasonname" text, "cleanatcheckinynanswerid" integer, "repairatcheckinynanswerid" integer, "reverserepairynanswerid" integer, "iscleanatcheckinreq" boolean, "isrepairatcheckinreq" boolean, "isreverserepairreq" boolean, "reverserepairparentassetinstanceid" integer, "assetinstanceid" integer, "locationid" integer, "isreverserepairchildassetreq" boolean, "workreqatcheckinynanswerid_isyes" text, "workflowtypename" text, "workflowtypetrafficlightid" integer, "moreworkreqynanswerid" integer, "workreqatcheckinynanswerid" integer, "workreqatcheckinynanswerid_isno" text, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline_stocklayerstocklocationeditor"("salesorderlineid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_stocklayerstocklocationeditor_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypename",
-           t."deliverypalletstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
-           t."isnoofcapsreq",
-           t."noofcaps",
-           t."salesorderlineid",
-           t."servicecontractfullname",
-           t."trafficlightid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."assetid",
-           t."hascheckinphoto",
-           t."dispatchorderid",
-           t."hasdispatchorderid",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."isconveyor",
-           t."isdispatchlayer",
-           t."stocklocationfullname",
-           t."parentstocklocationfullname",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."cleanatcheckinynanswerid",
-           t."repairatcheckinynanswerid",
-           t."reverserepairynanswerid",
-           t."iscleanatcheckinreq",
-           t."isrepairatcheckinreq",
-           t."isreverserepairreq",
-           t."reverserepairparentassetinstanceid",
-           t."assetinstanceid",
-           t."locationid",
-           t."isreverserepairchildassetreq",
-           t."workreqatcheckinynanswerid_isyes",
-           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
-           t."workflowtypetrafficlightid",
-           t."moreworkreqynanswerid",
-           t."workreqatcheckinynanswerid",
-           t."workreqatcheckinynanswerid_isno",
-           t."isgasregulator"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_StockLayerStockLocationID
-CREATE FUNCTION dbo."usp_processsalesorderline_stocklayerstocklocationid"(INOUT "salesorderlineid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "stocklayerstocklocationname" text DEFAULT NULL, "noofcaps" integer DEFAULT NULL, "cleanatcheckinynanswerid" integer DEFAULT NULL, "repairatcheckinynanswerid" integer DEFAULT NULL, "reverserepairynanswerid" integer DEFAULT NULL, "moreworkreqynanswerid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL, "screenconveyormodeid" integer DEFAULT NULL, "screendeliverypalletstocklocationid" integer DEFAULT NULL, "screendispatchorderid" integer DEFAULT NULL, "screenstockcagestocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."salesorderline" AS t ("stockcagestocklocationname", "stocklayerstocklocationname", "noofcaps", "cleanatcheckinynanswerid", "repairatcheckinynanswerid", "reverserepairynanswerid", "moreworkreqynanswerid", "webuid", "screenconveyormodeid", "screendeliverypalletstocklocationid", "screendispatchorderid", "screenstockcagestocklocationid") VALUES ($2, $3, $4, $5, $6, $7, $8, $9, $10, $11, $12, $13) RETURNING t."salesorderlineid" INTO "usp_processsalesorderline_stocklayerstocklocationid"."salesorderlineid";
-    ELSE
-        UPDATE dbo."salesorderline" AS t SET "stockcagestocklocationname" = coalesce($2, t."stockcagestocklocationname"), "stocklayerstocklocationname" = coalesce($3, t."stocklayerstocklocationname"), "noofcaps" = coalesce($4, t."noofcaps"), "cleanatcheckinynanswerid" = coalesce($5, t."cleanatcheckinynanswerid"), "repairatcheckinynanswerid" = coalesce($6, t."repairatcheckinynanswerid"), "reverserepairynanswerid" = coalesce($7, t."reverserepairynanswerid"), "moreworkreqynanswerid" = coalesce($8, t."moreworkreqynanswerid"), "webuid" = coalesce($9, t."webuid"), "screenconveyormodeid" = coalesce($10, t."screenconveyormodeid"), "screendeliverypalletstocklocationid" = coalesce($11, t."screendeliverypalletstocklocationid"), "screendispatchorderid" = coalesce($12, t."screendispatchorderid"), "screenstockcagestocklocationid" = coalesce($13, t."screenstockcagestocklocationid") WHERE t."salesorderlineid" = $1;
-    END IF;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_StockLayerStockLocationID', "usp_processsalesorderline_stocklayerstocklocationid"."salesorderlineid", '@SalesOrderLineID=' || coalesce($1::text, 'NULL') || ', ' || '@StockCageStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@StockLayerStockLocationName=' || coalesce($3::text, 'NULL') || ', ' || '@NoOfCaps=' || coalesce($4::text, 'NULL') || ', ' || '@CleanAtCheckInYNAnswerID=' || coalesce($5::text, 'NULL') || ', ' || '@RepairAtCheckInYNAnswerID=' || coalesce($6::text, 'NULL') || ', ' || '@ReverseRepairYNAnswerID=' || coalesce($7::text, 'NULL') || ', ' || '@MoreWorkReqYNAnswerID=' || coalesce($8::text, 'NULL') || ', ' || '@WebUID=' || coalesce($9::text, 'NULL') || ', ' || '@ScreenConveyorModeID=' || coalesce($10::text, 'NULL') || ', ' || '@ScreenDeliveryPalletStockLocationID=' || coalesce($11::text, 'NULL') || ', ' || '@ScreenDispatchOrderID=' || coalesce($12::text, 'NULL') || ', ' || '@ScreenStockCageStockLocationID=' || coalesce($13::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_Stored_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_stored_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_stored_reportlist"("salesorderid" integer DEFAULT NULL)
@@ -8246,25 +8141,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo."stocklocation" DEFAULT VALUES;
 END $$;
-
--- Silos/StockLocation_ItemReportList
-CREATE TYPE dbo."usp_getstocklocation_itemreportlist_row" AS ("assetcount" integer, "hasasset" boolean, "hasnoasset" boolean, "itemstocklocationid" integer, "itemstocklocationname" text, "locationid" integer, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "stocklocationtypeid" integer, "stocklocationtypename" text);
-CREATE FUNCTION dbo."usp_getstocklocation_itemreportlist"("hasasset" boolean DEFAULT NULL, "hasnoasset" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "stocklocationtypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_itemreportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetcount",
-           t."hasasset",
-           t."hasnoasset",
-           t."itemstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
-           t."locationid",
-           t."stocklocationstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."stocklocationtypeid",
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."stocklocationtypeid")
-    FROM dbo."stocklocation" t
-    WHERE ($3 IS NULL OR t."locationid" = $3)
-    ORDER BY t."stocklocationid"
-$$;
 
 -- Silos/StockLocation_StockCageCount
 CREATE TYPE dbo."usp_getstocklocation_stockcagecount_row" AS ("locationid" integer, "stockcagecount" integer, "stockcageservicecontractid" integer, "isstockcageforeignasset" boolean, "consignmentclientid" integer, "isinternal" boolean, "stockcageassetmodelid" integer, "stockcageassetstatusid" integer, "stockcagefailurecategoryid" integer, "stockcagemodelgroupid" integer, "assettypeid" integer, "isstockcagerepatriation" boolean, "stockcageownerclientid" integer, "stockcagereturnreasonid" integer);
