@@ -543,16 +543,6 @@ END $$;
 -- AssetMatchType
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/AssetMatchType
-CREATE TYPE dbo."usp_getassetmatchtype_row" AS ("assetmatchtypeid" integer, "assetmatchtypename" text, "isallcheckedinasset" boolean);
-CREATE FUNCTION dbo."usp_getassetmatchtype"("isallcheckedinasset" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetmatchtype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmatchtypeid",
-           t."assetmatchtypename",
-           t."isallcheckedinasset"
-    FROM dbo."assetmatchtype" t
-    ORDER BY t."assetmatchtypeid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- AssetModel
@@ -6174,61 +6164,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_ischeckedinservicecontractreqsummary_ro
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_List
-CREATE TYPE dbo."usp_getsalesorderline_list_row" AS ("assetserialno" text, "salesorderid" integer, "assetmatchtypename" text, "assetstatusid" integer, "assetid" integer, "assetstatusname" text, "badgeclientname" text, "clientpalletref" text, "consignmentclientname" text, "dispatchorderid" integer, "dispatchordernotext" text, "hasdispatchorderid" integer, "labelclientname" text, "manufacturerserialno" text, "moduleserialno" text, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "filterassetmatchtypeid" integer, "transferfromoriginatorclientname" text, "transferfromsalesorderid" integer, "transferfromsalesorderno" text, "transfertosalesorderid" integer, "transfertosalesorderno" text, "hasassetid" integer, "hastransferfromsalesorderid" integer, "hastransfertosalesorderid" integer, "hasdropdown" boolean, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "originalservicecontractid" integer, "originalservicecontractname" text, "originalservicetypeid" integer, "servicecontractname" text, "hasservicecontractid" integer, "servicecontractid" integer, "hasoriginalservicecontractid" integer, "suggestedownerclientname" text, "stocklayerstocklocationfullname" text, "returnreasonname" text, "trackingcode" text, "salesorderlineinvoicestatusname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_list"("salesorderid" integer DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "originalservicecontractid" integer DEFAULT NULL, "originalservicetypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."salesorderid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetstatusid",
-           t."assetid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."badgeclientname",
-           t."clientpalletref",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatchorderid",
-           t."dispatchordernotext",
-           t."hasdispatchorderid",
-           t."labelclientname",
-           t."manufacturerserialno",
-           t."moduleserialno",
-           t."salesorderlineid",
-           t."salesorderno",
-           t."trafficlightid",
-           t."filterassetmatchtypeid",
-           t."transferfromoriginatorclientname",
-           t."transferfromsalesorderid",
-           t."transferfromsalesorderno",
-           t."transfertosalesorderid",
-           t."transfertosalesorderno",
-           t."hasassetid",
-           t."hastransferfromsalesorderid",
-           t."hastransfertosalesorderid",
-           t."hasdropdown",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."originalassetmodelid"),
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."originalassettypeid"),
-           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."originalmanufacturerid"),
-           t."originalmanufactureyear",
-           t."originalservicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."originalservicecontractid"),
-           t."originalservicetypeid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."hasservicecontractid",
-           t."servicecontractid",
-           t."hasoriginalservicecontractid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid"),
-           t."stocklayerstocklocationfullname",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."trackingcode",
-           t."salesorderlineinvoicestatusname"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-      AND ($2 IS NULL OR t."assetstatusid" = $2)
-      AND ($3 IS NULL OR t."filterassetmatchtypeid" = $3)
-      AND ($4 IS NULL OR t."originalservicecontractid" = $4)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_MissingFileRefID
 CREATE TYPE dbo."usp_getsalesorderline_missingfilerefid_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "ownerclientid" integer, "ownerclientname" text, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text, "checkedindate" date, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "locationid" integer, "stocklayerstocklocationfullname" text);

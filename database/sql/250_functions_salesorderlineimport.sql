@@ -117,8 +117,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_validimport_row" LANGUAGE sql STABLE AS
     ORDER BY i."RowNo"
 $$;
 
--- The valid rows become the order's lines (the asset of that serial number where there is one); invalid rows
--- must be resolved or discarded first.
+-- The valid rows become the order's lines, expected assets of the open order (the asset of that serial number
+-- where there is one); invalid rows must be resolved or discarded first.
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_Commit(SalesOrderID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
@@ -128,11 +128,11 @@ BEGIN
     INSERT INTO dbo.salesorderline (salesorderid, assetserialno, assetid, consignmentclientid, assettypeid, assettypename,
             originalassettypeid, assetmodelid, assetmodelname, originalassetmodelid, manufacturerid, manufacturername,
             originalmanufacturerid, manufactureyear, originalmanufactureyear, servicecontractid, originalservicecontractid,
-            suggestedownerclientid, clientpalletref, salesorderno)
+            suggestedownerclientid, clientpalletref, salesorderno, assetmatchtypeid, filterassetmatchtypeid, assetstatusid)
     SELECT $1, i."AssetSerialNo", a.assetid, o.consignmentclientid, t.assettypeid, t.assettypename, t.assettypeid,
            m.assetmodelid, m.assetmodelname, m.assetmodelid, f.manufacturerid, f.manufacturername, f.manufacturerid,
-           i."ManufactureYear", i."ManufactureYear", s.servicecontractid, s.servicecontractid, c.clientid,
-           i."ClientPalletRef", o.salesorderno
+           i."ManufactureYear", i."ManufactureYear", coalesce(s.servicecontractid, d.servicecontractid),
+           coalesce(s.servicecontractid, d.servicecontractid), c.clientid, i."ClientPalletRef", o.salesorderno, 1, 1, 2
     FROM dbo.salesorderlineimport i
     JOIN dbo.salesorder o ON o.salesorderid = i."SalesOrderID"
     LEFT JOIN LATERAL (SELECT x.assetid FROM dbo.asset x WHERE upper(x.assetserialno) = upper(i."AssetSerialNo")
@@ -144,6 +144,9 @@ BEGIN
     LEFT JOIN LATERAL (SELECT x.* FROM dbo.servicecontract x WHERE upper(x.servicecontractname) = upper(btrim(i."ServiceContractName"))
                        ORDER BY (x.clientid = o.consignmentclientid) DESC NULLS LAST LIMIT 1) s ON true
     LEFT JOIN LATERAL (SELECT x.* FROM dbo.client x WHERE upper(x.clientname) = upper(btrim(i."SuggestedOwnerClientName")) LIMIT 1) c ON true
+    -- no contract named: the client's default one for the asset type
+    LEFT JOIN LATERAL (SELECT x.servicecontractid FROM dbo.servicecontract x WHERE x.clientid = o.consignmentclientid
+                       AND x.assettypeid = t.assettypeid AND x.isdefault AND x.isactive ORDER BY x.servicecontractid LIMIT 1) d ON true
     WHERE i."SalesOrderID" = $1 AND i."IsValid"
     ORDER BY i."RowNo";
     PERFORM dbo.SalesOrderLineImport_SetCounts($1);

@@ -27,8 +27,9 @@ BEGIN
         RAISE EXCEPTION '*The serial number % is already on this consignment order', btrim($1);
     END IF;
     IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo.salesorderline AS l (salesorderid, assetserialno, consignmentclientid, salesorderno)
-        SELECT $2, btrim($1), o.consignmentclientid, o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = $2
+        INSERT INTO dbo.salesorderline AS l (salesorderid, assetserialno, consignmentclientid, salesorderno, assetmatchtypeid,
+                filterassetmatchtypeid, assetstatusid)
+        SELECT $2, btrim($1), o.consignmentclientid, o.salesorderno, 1, 1, 2 FROM dbo.salesorder o WHERE o.salesorderid = $2
         RETURNING l.salesorderlineid INTO SalesOrderLineID;
     END IF;
     UPDATE dbo.salesorderline l SET assetserialno = btrim($1), originalassetmodelid = $4, originalassettypeid = $5,
