@@ -7,7 +7,8 @@
 CREATE SEQUENCE IF NOT EXISTS dbo.salesorderno_seq;
 SELECT setval('dbo.salesorderno_seq', coalesce((SELECT max(o.salesorderno) FROM dbo.salesorder o), 0) + 1, false);
 ALTER TABLE dbo.salesorder ALTER COLUMN salesorderstatusid SET DEFAULT 1,
-    ALTER COLUMN salesorderno SET DEFAULT nextval('dbo.salesorderno_seq');
+    ALTER COLUMN salesorderno SET DEFAULT nextval('dbo.salesorderno_seq'),
+    ALTER COLUMN isnotconfirmed SET DEFAULT true, ALTER COLUMN trafficlightid SET DEFAULT 2;
 -- A new service contract is Pending until it is confirmed (ServiceContract.Details' Confirm).
 ALTER TABLE dbo.servicecontract ALTER COLUMN ispending SET DEFAULT true, ALTER COLUMN servicecontractstatusname SET DEFAULT 'Pending',
     ALTER COLUMN trafficlightid SET DEFAULT 2;
@@ -126,6 +127,9 @@ RETURNS void LANGUAGE sql AS $$
         trafficlightid = CASE WHEN $2 IN (4, 6, 9, 10, 12) THEN 1 WHEN $2 = 7 THEN 3 ELSE 2 END,
         isconfirmed = $2 NOT IN (1, 7), isnotconfirmed = $2 IN (1, 7)
     WHERE o.salesorderid = $1;
+    -- the lines not yet checked in follow the order: Order Open, Confirmed, Delivered or Cancelled
+    UPDATE dbo.salesorderline l SET assetstatusid = CASE $2 WHEN 1 THEN 2 WHEN 2 THEN 3 WHEN 3 THEN 4 WHEN 7 THEN 1 END
+    WHERE l.salesorderid = $1 AND l.checkedindate IS NULL AND l.assetstatusid IN (1, 2, 3, 4) AND $2 IN (1, 2, 3, 7);
 $$;
 
 CREATE FUNCTION dbo.usp_ProcessSalesOrder_Confirm(SalesOrderID integer DEFAULT NULL, Undo boolean DEFAULT NULL)
