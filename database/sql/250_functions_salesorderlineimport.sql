@@ -117,8 +117,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_validimport_row" LANGUAGE sql STABLE AS
     ORDER BY i."RowNo"
 $$;
 
--- The valid rows become the order's lines, expected assets of the open order (the asset of that serial number
--- where there is one); invalid rows must be resolved or discarded first.
+-- The valid rows become the order's lines, expected assets of the open order at its delivery location (the
+-- asset of that serial number where there is one); invalid rows must be resolved or discarded first.
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_Commit(SalesOrderID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
@@ -128,11 +128,11 @@ BEGIN
     INSERT INTO dbo.salesorderline (salesorderid, assetserialno, assetid, consignmentclientid, assettypeid, assettypename,
             originalassettypeid, assetmodelid, assetmodelname, originalassetmodelid, manufacturerid, manufacturername,
             originalmanufacturerid, manufactureyear, originalmanufactureyear, servicecontractid, originalservicecontractid,
-            suggestedownerclientid, clientpalletref, salesorderno, assetmatchtypeid, filterassetmatchtypeid, assetstatusid)
+            suggestedownerclientid, clientpalletref, salesorderno, assetmatchtypeid, filterassetmatchtypeid, assetstatusid, locationid)
     SELECT $1, i."AssetSerialNo", a.assetid, o.consignmentclientid, t.assettypeid, t.assettypename, t.assettypeid,
            m.assetmodelid, m.assetmodelname, m.assetmodelid, f.manufacturerid, f.manufacturername, f.manufacturerid,
            i."ManufactureYear", i."ManufactureYear", coalesce(s.servicecontractid, d.servicecontractid),
-           coalesce(s.servicecontractid, d.servicecontractid), c.clientid, i."ClientPalletRef", o.salesorderno, 1, 1, 2
+           coalesce(s.servicecontractid, d.servicecontractid), c.clientid, i."ClientPalletRef", o.salesorderno, 1, 1, 2, o.locationid
     FROM dbo.salesorderlineimport i
     JOIN dbo.salesorder o ON o.salesorderid = i."SalesOrderID"
     LEFT JOIN LATERAL (SELECT x.assetid FROM dbo.asset x WHERE upper(x.assetserialno) = upper(i."AssetSerialNo")

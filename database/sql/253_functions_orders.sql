@@ -28,8 +28,8 @@ BEGIN
     END IF;
     IF $3 IS NULL OR $3 = 0 THEN
         INSERT INTO dbo.salesorderline AS l (salesorderid, assetserialno, consignmentclientid, salesorderno, assetmatchtypeid,
-                filterassetmatchtypeid, assetstatusid)
-        SELECT $2, btrim($1), o.consignmentclientid, o.salesorderno, 1, 1, 2 FROM dbo.salesorder o WHERE o.salesorderid = $2
+                filterassetmatchtypeid, assetstatusid, locationid)
+        SELECT $2, btrim($1), o.consignmentclientid, o.salesorderno, 1, 1, 2, o.locationid FROM dbo.salesorder o WHERE o.salesorderid = $2
         RETURNING l.salesorderlineid INTO SalesOrderLineID;
     END IF;
     UPDATE dbo.salesorderline l SET assetserialno = btrim($1), originalassetmodelid = $4, originalassettypeid = $5,

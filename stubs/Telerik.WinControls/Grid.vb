@@ -235,9 +235,10 @@ Namespace Telerik.WinControls.UI
                 native.Tag = column
                 GridControl.Columns.Add(native)
             Next
-            ' Columns pinned left are moved first and frozen.
+            ' Columns pinned left are moved first and frozen. A DataGridView freezes columns only from the left, so
+            ' columns pinned right (a grid's tick column) are kept in view there, after them.
             Dim index = 0
-            For Each column In _columns.Where(Function(c) c.PinPosition = PinnedColumnPosition.Left)
+            For Each column In _columns.Where(Function(c) c.PinPosition = PinnedColumnPosition.Left).Concat(_columns.Where(Function(c) c.PinPosition = PinnedColumnPosition.Right))
                 GridControl.Columns(column.Name).DisplayIndex = index
                 index += 1
             Next

@@ -27,10 +27,10 @@ Namespace Controls.Grids
         ' Other names the screens use, each for the kind above it means.
         Hidden = ValueCell
         HiddenID = ValueCell
-        HiddenField = ValueCell
         SystemColumn = ValueCell
         HiddenColumn = ValueCell
         HiddenText = Text ' shown where the screens give it a caption (stocktake and VAT rate lists), as a text column
+        HiddenField = Text ' likewise (the destruction approval import's serial number and error message)
         HiddenInteger = ValueCell
         RadGridViewTextBoxColumn = TextBox
         TextBoxColumn = TextBox
