@@ -60,7 +60,7 @@ Public Class OrdersTests
   ''' <summary>
   ''' The consignment line import: the workbook's rows are bulk-copied and validated; a row of an unknown asset
   ''' type and a repeated serial number are invalid with their reasons, the valid rows are committed as the
-  ''' order's lines only once the invalid ones are discarded.
+  ''' order's lines only once the invalid ones are discarded, and show on the order's lines tab.
   ''' </summary>
   <Fact>
   Public Sub ConsignmentLineImportSplitsValidFromInvalidRowsAndCommitsTheValidOnes()
@@ -117,6 +117,15 @@ Public Class OrdersTests
     Assert.True(committed.Success, committed.ErrorMessage)
     Assert.Equal("IMP-1", Scalar(_db, "SELECT string_agg(AssetSerialNo || '/' || AssetTypeName, ',') FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0", order.SalesOrderID).ToString().Split("/"c)(0))
     Assert.Equal(typeName, Scalar(_db, "SELECT AssetTypeName FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0", order.SalesOrderID))
+
+    ' SalesOrder.Details' lines tab opens on the first match type its filter offers (All Original): the committed
+    ' line is there, an expected asset of the open order that follows the order once it is confirmed.
+    Dim firstFilter = dal.AssetMatchType.Get(False).Data.Rows(0).Field(Of Integer)("AssetMatchTypeID")
+    Assert.Equal(-5, firstFilter)
+    Dim line = Assert.Single(dal.SalesOrderLine_List.Get(order.SalesOrderID, Nothing, firstFilter).Data.AsEnumerable())
+    Assert.Equal({"IMP-1", "Expected Asset", "Order Open"}, {"AssetSerialNo", "AssetMatchTypeName", "AssetStatusName"}.Select(Function(c) line.Field(Of String)(c)))
+    Assert.True(dal.SalesOrder_Confirm.Execute(order.SalesOrderID, False).Success)
+    Assert.Equal("Order Confirmed", Scalar(_db, "SELECT s.AssetStatusName FROM dbo.SalesOrderLine l JOIN dbo.AssetStatus s USING (AssetStatusID) WHERE l.SalesOrderID = @p0", order.SalesOrderID))
     File.Delete(workbook)
   End Sub
 
