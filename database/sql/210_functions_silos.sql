@@ -7101,30 +7101,6 @@ RETURNS SETOF dbo."usp_getservicecontract_list_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."servicecontractid"
 $$;
 
--- Silos/ServiceContract_SimpleList
-CREATE TYPE dbo."usp_getservicecontract_simplelist_row" AS ("servicecontractid" integer, "clientid" integer, "assettypeid" integer, "servicecontractfullname" text, "servicetypeid" integer, "consignmentclientid" integer, "servicecontractname" text, "servicecontractnamewithdefault" text, "isactive" boolean, "isnotquarantine" boolean, "isnotrepatriation" boolean, "isconfirmed" boolean);
-CREATE FUNCTION dbo."usp_getservicecontract_simplelist"("clientid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "servicetypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "isnotquarantine" boolean DEFAULT NULL, "isnotrepatriation" boolean DEFAULT NULL, "isconfirmed" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontract_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."servicecontractid",
-           t."clientid",
-           t."assettypeid",
-           t."servicecontractfullname",
-           t."servicetypeid",
-           t."consignmentclientid",
-           t."servicecontractname",
-           t."servicecontractnamewithdefault",
-           t."isactive",
-           t."isnotquarantine",
-           t."isnotrepatriation",
-           t."isconfirmed"
-    FROM dbo."servicecontract" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."servicetypeid" = $3)
-      AND (NOT coalesce($5, false) OR t."isactive")
-    ORDER BY t."servicecontractid"
-$$;
-
 -- Silos/ServiceContract_UpdateAssetType
 CREATE FUNCTION dbo."usp_processservicecontract_updateassettype"()
 RETURNS void LANGUAGE plpgsql AS $$

@@ -178,3 +178,25 @@ BEGIN
         RAISE EXCEPTION '*The report file % does not exist', $2;
     END IF;
 END $$;
+
+-- Silos/ServiceContract_SimpleList (the Service Contract filters of the report screens, among others): the
+-- service contracts with their client as the consignment client; a quarantine or repatriation contract is one
+-- of that service type (or so marked), the flags are never empty (the Silo's filter reads them as booleans).
+CREATE TYPE dbo.usp_getservicecontract_simplelist_row AS (servicecontractid integer, clientid integer, assettypeid integer, servicecontractfullname text, servicetypeid integer, consignmentclientid integer, servicecontractname text, servicecontractnamewithdefault text, isactive boolean, isnotquarantine boolean, isnotrepatriation boolean, isconfirmed boolean);
+CREATE FUNCTION dbo.usp_GetServiceContract_SimpleList(clientid integer DEFAULT NULL, assettypeid integer DEFAULT NULL,
+        servicetypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL, isactive boolean DEFAULT NULL,
+        isnotquarantine boolean DEFAULT NULL, isnotrepatriation boolean DEFAULT NULL, isconfirmed boolean DEFAULT NULL)
+RETURNS SETOF dbo.usp_getservicecontract_simplelist_row LANGUAGE sql STABLE AS $$
+    SELECT * FROM (
+        SELECT t.servicecontractid, t.clientid, t.assettypeid, coalesce(t.servicecontractfullname, t.servicecontractname), t.servicetypeid,
+               coalesce(t.consignmentclientid, t.clientid) AS consignmentclientid, t.servicecontractname,
+               t.servicecontractname || CASE WHEN t.isdefault THEN ' (Default)' ELSE '' END, coalesce(t.isactive, false) AS isactive,
+               NOT coalesce(t.isquarantine, t.servicetypeid = 4, false) AS isnotquarantine,
+               NOT coalesce(t.isrepatriation, t.servicetypeid = 2, false) AS isnotrepatriation, coalesce(t.isconfirmed, false) AS isconfirmed
+        FROM dbo.servicecontract t
+        WHERE ($1 IS NULL OR t.clientid = $1) AND ($2 IS NULL OR t.assettypeid = $2) AND ($3 IS NULL OR t.servicetypeid = $3)) r
+    WHERE ($4 IS NULL OR r.consignmentclientid = $4) AND (NOT coalesce($5, false) OR r.isactive)
+      AND (NOT coalesce($6, false) OR r.isnotquarantine) AND (NOT coalesce($7, false) OR r.isnotrepatriation)
+      AND (NOT coalesce($8, false) OR r.isconfirmed)
+    ORDER BY r.servicecontractname, r.servicecontractid
+$$;
