@@ -1,0 +1,129 @@
+' The Reporting screens of issue 20 (Client Summary Report, Client Processing Report, Asset Codes & Failures, Check
+' In Differences, Client Portal Reports, Operative Activity's drop-down) through the Silos and the CSV exports their
+' screens call, over assets checked in and processed by the check-in and processing steps' procedures.
+Imports System.IO
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.Helpers
+Imports Xunit
+
+<Collection("database")>
+Public Class ReportScreensTests
+
+  Private ReadOnly _db As DatabaseFixture
+  Private ReadOnly _dal As AppDBService
+
+  Public Sub New(db As DatabaseFixture)
+    _db = db
+    _dal = OpenDataLayer(db)
+  End Sub
+
+  ''' <summary>A client with a refurbishment contract of a visual test and a functional test, and an order; RPT-A checked in
+  ''' and passed both steps, RPT-B checked in with a critical visual fail (failure code VT01, "Cracked case").</summary>
+  Private Function ProcessedOrder() As (ClientID As Integer, SalesOrderID As Integer, ContractID As Integer)
+    Dim order = NewOrder(_db, "Report client " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim contract = CInt(Scalar(_db, "INSERT INTO dbo.ServiceContract (ClientID, AssetTypeID, ServiceTypeID, ServiceContractName, IsActive, IsConfirmed) VALUES (@p0, 1, 3, 'Refurb', true, true) RETURNING ServiceContractID", order.ClientID))
+    Scalar(_db, "INSERT INTO dbo.ServiceItem (ServiceContractID, ServiceItemName, ServiceItemTypeID, SortOrder, IsActive) VALUES (@p0, 'Visual Test', 1, 1, true), (@p0, 'Functional Test', 2, 2, true)", contract)
+    Scalar(_db, "INSERT INTO dbo.FailureCategory (FailureCategoryName, CompositeFailureCode, IsActive) SELECT 'Cracked case', 'VT01', true WHERE NOT EXISTS (SELECT 1 FROM dbo.FailureCategory WHERE CompositeFailureCode = 'VT01')")
+    For Each serial In {"RPT-A", "RPT-B"}
+      Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=serial, AssetTypeID:=1, ServiceContractID:=contract)
+      Assert.True(line.Success, line.ErrorMessage)
+      Assert.True(_dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, line.ReturnValue).Success)
+      Dim first = CInt(Scalar(_db, "SELECT min(AssetServiceItemID) FROM dbo.AssetServiceItem WHERE SalesOrderLineID = @p0", line.ReturnValue))
+      If serial = "RPT-A" Then
+        For Each id In {first, first + 1}
+          Assert.True(_dal.AssetServiceItem.Save(id, "OK", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).Success)
+        Next
+      Else
+        Assert.True(_dal.AssetServiceItem.Save(first, "Case cracked", Nothing, Nothing, Nothing, Nothing, "VT01", Nothing, Nothing).Success)
+      End If
+      Assert.True(_dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, line.ReturnValue).Success)
+    Next
+    Return (order.ClientID, order.SalesOrderID, contract)
+  End Function
+
+  Private Shared Function Csv(result As GALROREN.Common.Structures.JobHelperResult) As String
+    Assert.False(result.IsCriticalError, result.CriticalErrorMessage)
+    Assert.NotNull(result.Information)
+    Return File.ReadAllText(result.Information)
+  End Function
+
+  ''' <summary>Client Summary Report: the summary counts the client's lines by outcome (one refurbished, one still in
+  ''' processing) as counts and fractions; its CSV and the asset breakdown's hold them; a client with no lines has no data.</summary>
+  <Fact>
+  Public Sub ClientSummaryCountsTheLinesByOutcomeAndExportsThem()
+    Dim order = ProcessedOrder()
+    Dim row = _dal.SalesOrderLine_Summary_ReportList.Get(ConsignmentClientID:=order.ClientID).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal({2, 1, 1}, {row.Field(Of Integer)("TotalCount"), row.Field(Of Integer)("RefurbishedOutstandingCount"), row.Field(Of Integer)("WIPWaitingProcessingCount")})
+    Assert.Equal(0.5D, row.Field(Of Decimal)("TotalRefurbishedPercentage"))
+
+    Assert.Contains("50.00%", Csv(CSVReportHelper.ExportSalesOrderLine_AssetSummary(order.ClientID)))
+    Dim breakdown = Csv(CSVReportHelper.ExportSalesOrderLine_AssetBreakdown(order.ClientID))
+    Assert.Contains("RPT-A", breakdown)
+    Assert.Contains("RPT-B", breakdown)
+    Assert.Null(CSVReportHelper.ExportSalesOrderLine_AssetSummary(NewOrder(_db, "Quiet client").ClientID).Information)
+  End Sub
+
+  ''' <summary>Client Processing Report and Asset Codes &amp; Failures: the steps' results are counted per model (a visual
+  ''' pass, a visual critical fail, one asset complete); the critical step is listed with the failure category of its
+  ''' code, and the in-stock filter leaves out steps of assets not in a cage.</summary>
+  <Fact>
+  Public Sub ProcessingReportAndCodesAndFailuresShowTheStepsResults()
+    Dim order = ProcessedOrder()
+    Dim summary = _dal.SalesOrderLine_ProcessingSummaryList.Get(Date.Today, Date.Today, ConsignmentClientID:=order.ClientID).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal({2, 1, 1, 1, 1}, {"TotalCheckedInAssetCount", "TotalVisualTestPassCount", "TotalVisualTestCriticalFailCount", "TotalFunctionalTestPassCount", "ProcessingCompleteCount"}.Select(Function(c) summary.Field(Of Integer)(c)))
+    Assert.Contains("RPT-B", Csv(CSVReportHelper.ExportSalesOrderLine_ProcessingBreakdown(order.ClientID, Date.Today, Date.Today)))
+
+    Dim steps = _dal.AssetServiceItem_CodeAndFailureList.Get(Date.Today, Date.Today, ConsignmentClientID:=order.ClientID, IsInStock:=False, IsLast:=True).Data.AsEnumerable()
+    Assert.Equal(3, steps.Count())
+    Dim critical = steps.Single(Function(r) r.Field(Of String)("AssetServiceItemStatusName") = "Critical Fail")
+    Assert.Equal({"RPT-B", "Cracked case"}, {critical.Field(Of String)("AssetSerialNo"), critical.Field(Of String)("FailureCategoryName")})
+    _dal.ExpireAllCache()
+    Assert.Equal(0, _dal.AssetServiceItem_CodeAndFailureList.Get(Date.Today, Date.Today, ConsignmentClientID:=order.ClientID, IsInStock:=True).Data.Rows.Count)
+  End Sub
+
+  ''' <summary>Check In Differences: a line the order expected as one model that was checked in as another is listed with
+  ''' both; with "Has Service Contract Diff?" it is not, its contract being the expected one.</summary>
+  <Fact>
+  Public Sub CheckInDifferencesListsALineCheckedInAsAnotherModel()
+    Dim order = ProcessedOrder()
+    Dim expected = CInt(Scalar(_db, "INSERT INTO dbo.AssetModel (AssetModelName, AssetTypeID) VALUES ('Expected model', 1) RETURNING AssetModelID"))
+    Dim found = CInt(Scalar(_db, "INSERT INTO dbo.AssetModel (AssetModelName, AssetTypeID) VALUES ('Found model', 1) RETURNING AssetModelID"))
+    Dim lineId = CInt(Scalar(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, ConsignmentClientID, AssetModelID, OriginalAssetModelID, ServiceContractID, OriginalServiceContractID) VALUES (@p0, 'RPT-C', @p1, @p2, @p2, @p3, @p3) RETURNING SalesOrderLineID", order.SalesOrderID, order.ClientID, expected, order.ContractID))
+    Assert.True(_dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, SalesOrderLineID:=lineId, AssetSerialNo:="RPT-C", AssetTypeID:=1, AssetModelID:=found, ServiceContractID:=order.ContractID).Success)
+
+    Dim row = _dal.SalesOrderLine_CheckInChangeList.Get(Nothing, order.ClientID, Nothing, Nothing, False).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal({"RPT-C", "Found model", "Expected model"}, {"AssetSerialNo", "AssetModelName", "OriginalAssetModelName"}.Select(Function(c) row.Field(Of String)(c)))
+    Assert.Equal(0, _dal.SalesOrderLine_CheckInChangeList.Get(Nothing, order.ClientID, Nothing, Nothing, True).Data.Rows.Count)
+  End Sub
+
+  ''' <summary>Client Portal Reports: a report file is Pending until the job gives it its file (Created); one the job found
+  ''' no data for is No Data and left out when No Data is excluded; Remove File makes it Pending again.</summary>
+  <Fact>
+  Public Sub ReportFileStatusFollowsItsFileAndTheJobsNoData()
+    Dim order = NewOrder(_db, "Portal client")
+    Dim ids = {1, 2}.Select(Function(t) CInt(Scalar(_db, "INSERT INTO dbo.ReportFile (ClientID, ReportTypeID, IsMonth, IsWeek, IsActive, FromDate, ToDate, DateRangeText) VALUES (@p0, @p1, true, false, true, date '2026-01-01', date '2026-01-31', 'January 2026') RETURNING ReportFileID", order.ClientID, t))).ToArray()
+    Dim fileRef = CInt(Scalar(_db, "INSERT INTO dbo.FileRef (FileName, FileExtension) VALUES ('Portal', '.csv') RETURNING FileRefID"))
+    Assert.True(_dal.ReportFile_FileRefID.Save(fileRef, ids(0)).Success)
+    Assert.True(_dal.ReportFile_IsActive.Save(False, ids(1)).Success)
+    Dim status = Function(active As Boolean) _dal.ReportFile.Get(order.ClientID, Nothing, True, False, active, New Date(2026, 1, 1), New Date(2026, 12, 31)).Data.AsEnumerable().
+      Select(Function(r) r.Field(Of String)("ReportStatusName") & " " & r.Field(Of String)("FileRefFullName")).ToList()
+
+    Assert.Equal({"Created Portal.csv", "No Data "}, status(False))
+    Assert.Equal({"Created Portal.csv"}, status(True))
+    Assert.True(_dal.ReportFile_FileRefID.Save(Nothing, ids(0)).Success)
+    _dal.ExpireAllCache()
+    Assert.Equal({"Pending "}, status(True))
+  End Sub
+
+  ''' <summary>Operative Activity's Processed By lists the active internal users, not a client's own user.</summary>
+  <Fact>
+  Public Sub ProcessedByListsInternalUsersOnly()
+    Dim order = NewOrder(_db, "Web client")
+    _dal.ExpireAllCache()
+    Scalar(_db, "INSERT INTO dbo.DBUser (UserName, DisplayName, UserInitials, UserRoleID, ClientID, IsActive) VALUES ('clientuser' || @p0, 'Client user', 'CU', 1, @p0, true)", order.ClientID)
+    Dim initials = _dal.DBUser_SimpleList.Get(True, Nothing, True, False).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("UserInitials")).ToList()
+    Assert.NotEmpty(initials)
+    Assert.DoesNotContain("CU", initials)
+  End Sub
+
+End Class
