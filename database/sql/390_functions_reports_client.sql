@@ -62,7 +62,7 @@ LANGUAGE sql STABLE AS $$
                   WHERE i.salesorderlineid = l.salesorderlineid AND i.assetserviceitemstatusname ILIKE 'Critical Fail%' LIMIT 1),
                  dbo.stocklocation_fullname(l.stockcagestocklocationid), dbo.stocklocation_fullname(l.stocklayerstocklocationid),
                  l.handlingunitstocklocationname, CASE WHEN l.isinstock THEN dbo.stocklocation_fullname(l.stocklayerstocklocationid) END, l.stockcageresortdate,
-                 l.foreignassetdecisiondatetime, l.assetmatchtypeid IN (3, 4, 10), l.processedbyuid, u.userinitials,
+                 l.foreignassetdecisiondatetime, coalesce(l.assetmatchtypeid IN (3, 4, 10), false), l.processedbyuid, u.userinitials,
                  coalesce(l.processeddatetime, l.checkedindatetime, l.checkedindate::timestamp), u.userroleid, r.userrolename,
                  CASE WHEN l.checkedindate IS NULL THEN 'Awaiting Check In'
                       WHEN s.assetstatusid = 17 THEN 'Transferred'
@@ -198,7 +198,13 @@ RETURNS SETOF dbo.usp_getsalesorderline_processingsummarylist_row LANGUAGE sql S
            count(*) FILTER (WHERE x.cleaningcheck = 'Pass')::int,
            count(*) FILTER (WHERE x.assetmatchtypeid = 11)::int, count(*) FILTER (WHERE x.assetmatchtypeid = 10)::int,
            count(*) FILTER (WHERE x.assetmatchtypeid IN (3, 4))::int, count(*) FILTER (WHERE NOT x.isforeignasset)::text,
-           count(x.stockcageresortdate)::int, count(x.dispatchorderno)::int, 0, 0, 0
+           count(x.stockcageresortdate)::int, count(x.dispatchorderno)::int,
+           count(*) FILTER (WHERE x.salesorderlineid IN (SELECT l.salesorderlineid FROM dbo.salesorderline l JOIN dbo.ynanswer y
+               ON y.ynanswerid = l.cleanatcheckinynanswerid AND y.ynanswername = 'Yes'))::int,
+           count(*) FILTER (WHERE x.salesorderlineid IN (SELECT l.salesorderlineid FROM dbo.salesorderline l JOIN dbo.ynanswer y
+               ON y.ynanswerid = l.repairatcheckinynanswerid AND y.ynanswername = 'Yes'))::int,
+           count(*) FILTER (WHERE x.salesorderlineid IN (SELECT l.salesorderlineid FROM dbo.salesorderline l JOIN dbo.ynanswer y
+               ON y.ynanswerid = l.reverserepairynanswerid AND y.ynanswername = 'Yes'))::int
     FROM dbo.report_lines() x
     WHERE x.checkedindate IS NOT NULL AND ($1 IS NULL OR x.checkedindate >= $1) AND ($2 IS NULL OR x.checkedindate <= $2)
       AND ($3 IS NULL OR x.assetmodelid = $3) AND ($4 IS NULL OR x.assettypeid = $4) AND x.consignmentclientid = $5
