@@ -2974,38 +2974,8 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ConveyorOutput
-CREATE TYPE dbo."usp_getconveyoroutput_row" AS ("assetcount" integer, "assetmodelname" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "conveyorlaneid" integer, "failurecategoryname" text, "id" integer, "modelgroupname" text, "ownerclientname" text, "returnreasonname" text, "servicecontractname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "dispatchorderno" integer, "conveyormodeid" integer, "trafficlightid" integer, "workflowtypename" text);
-CREATE FUNCTION dbo."usp_getconveyoroutput"("stockcagestocklocationid" integer DEFAULT NULL, "conveyormodeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getconveyoroutput_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetcount",
-           t."assetmodelname",
-           t."assetstatusname",
-           t."assettypename",
-           t."consignmentclientname",
-           t."conveyorlaneid",
-           t."failurecategoryname",
-           t."id",
-           t."modelgroupname",
-           t."ownerclientname",
-           t."returnreasonname",
-           t."servicecontractname",
-           t."stockcagestocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           t."dispatchorderno",
-           t."conveyormodeid",
-           t."trafficlightid",
-           t."workflowtypename"
-    FROM dbo."conveyoroutput" t
-    ORDER BY t."conveyoroutputid"
-$$;
 
 -- Silos/ConveyorOutput
-CREATE FUNCTION dbo."usp_saveconveyoroutput"("conveyorlaneid" integer DEFAULT NULL, INOUT "id" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."conveyoroutput" ("conveyorlaneid", "id") VALUES ($1, $2);
-END $$;
 
 -- Silos/ConveyorOutput_ByStockCageStockLocationID
 CREATE TYPE dbo."usp_getconveyoroutput_bystockcagestocklocationid_row" AS ("dispatchorderid" integer, "dispatchorderno" integer, "stockcagestocklocationid" integer);
@@ -3019,12 +2989,6 @@ RETURNS SETOF dbo."usp_getconveyoroutput_bystockcagestocklocationid_row" LANGUAG
 $$;
 
 -- Silos/ConveyorOutput_Refresh
-CREATE FUNCTION dbo."usp_processconveyoroutput_refresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConveyorOutput_Refresh', NULL, NULL);
-END $$;
 
 -- Silos/ConveyorOutput_StockCageStockLocationName
 CREATE TYPE dbo."usp_getconveyoroutput_stockcagestocklocationname_row" AS ("stockcagestocklocationid" integer, "fullstockcagestocklocationname" text, "conveyormodeid" integer, "stockcagestocklocationname" text, "stocktakestocklocationid" integer);
@@ -3920,12 +3884,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ErrorLog_Retry
-CREATE FUNCTION dbo."usp_system_processerrorlog_retry"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessErrorLog_Retry', NULL, NULL);
-END $$;
 
 -- Silos/ErrorLog_SQLTimeoutList
 CREATE TYPE dbo."usp_system_geterrorlog_sqltimeoutlist_row" AS ("eventname" text, "fromdatetime" timestamp, "querytimeout" integer, "timeoutcount" integer, "todatetime" timestamp);
@@ -5157,17 +5115,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/RepatAssetAllOwner_RecipientList
-CREATE TYPE dbo."usp_getrepatassetallowner_recipientlist_row" AS ("emailaddress" text, "isbcc" boolean, "iscc" boolean, "displayname" text, "isexternal" boolean);
-CREATE FUNCTION dbo."usp_getrepatassetallowner_recipientlist"("isexternal" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatassetallowner_recipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."emailaddress",
-           t."isbcc",
-           t."iscc",
-           t."displayname",
-           t."isexternal"
-    FROM dbo."repatassetallowner" t
-    ORDER BY t."repatassetallownerid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAssetDecision
@@ -6357,12 +6304,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_operativedestructionlist_row" LANGUAGE 
 $$;
 
 -- Silos/SalesOrderLine_OperativeProcessingCalc
-CREATE FUNCTION dbo."usp_processsalesorderline_operativeprocessingcalc"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_OperativeProcessingCalc', NULL, NULL);
-END $$;
 
 -- Silos/SalesOrderLine_OperativeProcessingList
 CREATE TYPE dbo."usp_getsalesorderline_operativeprocessinglist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "noofcaps" integer, "operativeprocessingstatusname" text, "processedbyuid" integer, "processeddatetime" timestamp, "processeduserinitials" text, "servicecontractid" integer, "servicecontractname" text, "userroleid" integer, "userrolename" text, "assetstatusname" text, "dispatcheddate" date, "dispatchorderno" integer, "dispatchtoclientname" text, "dispatchtofulladdress" text, "servicetypename" text);
@@ -6399,12 +6340,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_operativeprocessinglist_row" LANGUAGE s
 $$;
 
 -- Silos/SalesOrderLine_OperativeProcessingRefresh
-CREATE FUNCTION dbo."usp_processsalesorderline_operativeprocessingrefresh"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_OperativeProcessingRefresh', NULL, NULL);
-END $$;
 
 -- Silos/SalesOrderLine_OriginalServiceContractList
 CREATE TYPE dbo."usp_getsalesorderline_originalservicecontractlist_row" AS ("assetserialno" text, "consignmentclientid" integer, "isselected" boolean, "originalassetmodelid" integer, "originalassetmodelname" text, "originalassettypeid" integer, "originalassettypename" text, "originalmanufacturerid" integer, "originalmanufacturername" text, "originalmanufactureyear" integer, "originalservicecontractfullname" text, "salesorderid" integer, "salesorderlineid" integer);
@@ -7409,12 +7344,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderMode_Overnight
-CREATE FUNCTION dbo."usp_processsalesordermode_overnight"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderMode_Overnight', NULL, NULL);
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderStatus

@@ -74,7 +74,8 @@ FROM (VALUES
     (2859, 772, 'ExecProcAssetStatusHistoryRefresh', 'Asset Status History Refresh', 1, 'StoredProc', 36, 'ExecuteGenericProcedure', 'usp_ProcessAssetStatusHistory_Refresh'),
     (2947, 784, 'ExecProcClientInvoiceLineCalcAssetStorageRefresh', 'Client Invoice Line Calc Asset Storage Refresh', 1, 'StoredProc', 36, 'ExecuteGenericProcedure', 'usp_ProcessClientInvoiceLine_CalcAssetStorageRefresh'),
     (2967, 788, 'ExecProcAssetEventRefresh', 'Asset Event Refresh', 1, 'StoredProc', 36, 'ExecuteGenericProcedure', 'usp_ProcessAssetEvent_Refresh'),
-    (2975, 789, 'CustomAssetEventReportGenerator', 'Asset Event Report Generator', 2, 'Custom', 27, 'Custom', NULL)
+    (2975, 789, 'CustomAssetEventReportGenerator', 'Asset Event Report Generator', 2, 'Custom', 27, 'Custom', NULL),
+    (2977, 703, 'SQLTimeoutAlert', 'SQL Timeout Alert', 2, 'Custom', 57, 'SQLTimeoutAlert', NULL)
 
 ) AS v(JobID, JobDefID, JobName, DisplayName, OperationTypeID, OperationTypeName, OperationSubTypeID, OperationSubTypeName, ProcName)
 WHERE NOT EXISTS (SELECT 1 FROM dbo.DBScheduleJob j WHERE j.JobID = v.JobID);

@@ -2494,7 +2494,7 @@ Namespace Constants
         ''' GALROREN_drgserver_GALROREN = 168. The numbers have no arithmetic link to the definition
         ''' numbers. FileChecker is 88 in DBScheduleJobDef, while its jobs here run from
         ''' FileCheckerDRGTEST = 1022 to FileCheckerdrgthntestserverDRGTHNTEST = 2746. Values rise
-        ''' strictly from top to bottom, ending at 2976, and none repeats; VB would accept a repeat
+        ''' strictly from top to bottom, ending at 2977, and none repeats; VB would accept a repeat
         ''' silently. The blocks from ClientInvoiceCalcTotals (2804) onward give each definition
         ''' eight consecutive numbers in one suffix order: drgserverGALROREN, DRGTEST, DRGQA,
         ''' drgtestserverDRGTEST, DRGTHNTEST, DRGTHNQA, drgthnserverDRGTHN,
@@ -3271,6 +3271,9 @@ Namespace Constants
             CustomAssetEventReportGeneratorDRGTHNQA = 2974
             CustomAssetEventReportGeneratordrgthnserverDRGTHN = 2975
             CustomAssetEventReportGeneratordrgthntestserverDRGTHNTEST = 2976
+
+            'SQL Timeout Alert - drgthnserver
+            SQLTimeoutAlertdrgthnserverDRGTHN = 2977
 
         End Enum
 
