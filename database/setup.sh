@@ -194,6 +194,9 @@ CREATE DATABASE :"db" OWNER galroren_dbo ENCODING 'UTF8' TEMPLATE template0;
 ALTER DATABASE :"db" SET search_path = dbo, public;
 SQL
 
+# SQL Server's master database (the logins the security job reads and changes): PostgreSQL's postgres database.
+psql_su -d postgres -1 -c "SET client_min_messages = warning" -f "$HERE/master.sql"
+
 # Schema, functions and seed rows, in one transaction, as the owner role.
 SQL_FILES=()
 for f in "$HERE"/sql/*.sql; do SQL_FILES+=(-f "$f"); done

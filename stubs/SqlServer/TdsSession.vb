@@ -253,7 +253,7 @@ Public Class TdsSession
     Dim csb As New NpgsqlConnectionStringBuilder With {
       .Host = PgHost, .Port = PgPort,
       .Username = _userName.ToLowerInvariant(), .Password = password,
-      .Database = If(database = "", "postgres", database.ToLowerInvariant()),
+      .Database = If(database = "" OrElse database.Equals("master", StringComparison.OrdinalIgnoreCase), "postgres", database.ToLowerInvariant()),
       .SearchPath = "dbo,public", .Pooling = False, .Enlist = False, .Timeout = 15,
       .ApplicationName = If(appName.Length > 60, appName.Substring(0, 60), appName)}
     Dim pg As New NpgsqlConnection(csb.ConnectionString)
