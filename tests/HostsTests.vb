@@ -200,7 +200,7 @@ Public Class HostsTests
     Assert.Contains("From: ""GALROREN Repatriation"" <repatriation@localhost>", message)
     Assert.Matches("(?m)^To: .*industry@example\.test", message)
     Assert.Matches("(?m)^Cc: .*desk@example\.test", message)
-    Assert.Contains("Assets whose owner is unknown " & suffix, message)
+    Assert.Contains("Assets whose owner is unknown " & suffix, Attachment(message, "text/html; charset=utf-8"))
     Dim csv = Attachment(message, ".csv")
     Assert.Contains("Serial No", csv)
     Assert.Contains("WAIT" & suffix, csv)

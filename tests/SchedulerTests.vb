@@ -215,6 +215,36 @@ Public Class SchedulerTests
     Dim blobs = New GALROREN.Common.Helpers.BlobStorageHelper().GetBlobList().Item2
     Dim fileRefID = CInt(Scalar("SELECT min(FileRefID) FROM dbo.AssetCheckInFile WHERE AssetCheckInID = @p0", checkIn))
     Assert.Contains(fileRefID.ToString(), blobs)
+    Assert.Equal(fileRefID, CInt(Scalar("SELECT FileRefID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", line)))
+  End Sub
+
+  ''' <summary>
+  ''' SecurityRefresh (596) on PostgreSQL roles, run by the scheduler stand-in under its own login: a user with no
+  ''' login gets one, joins its role's SQL role and is e-mailed a temporary password that logs in; an inactive
+  ''' user's login is no longer a user of the database.
+  ''' </summary>
+  <Fact>
+  Public Sub SecurityRefreshMakesMissingLoginsAndDropsInactiveUsers()
+    Dim suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim dal = OpenDataLayer()
+    Scalar("INSERT INTO dbo.DBUser (UserName, DisplayName, EmailAddress, UserRoleID, IsActive) VALUES (@p0, 'New', @p1, 3, true)", "new" & suffix, $"new-{suffix}@example.test")
+    Dim leftID = CInt(Scalar("SELECT DBUserID FROM dbo.usp_Permissions_SaveDBUser(UserName => @p0, DisplayName => 'Left', UserRoleID => 3)", "left" & suffix))
+    Scalar("UPDATE dbo.DBUser SET IsActive = false WHERE DBUserID = @p0", leftID)
+    Assert.True(CBool(Scalar("SELECT dbo.fn_IsRoleMember(@p0, 'galroren_users')", "galroren_left" & suffix)))
+    Dim before = _hosts.Messages().Count
+    Assert.True(dal.DBSchedule_Immediate.Execute(DBScheduleJobDef.SecurityRefresh).Success)
+
+    Dim output = RunScheduler()
+
+    Assert.Contains($"job {CInt(DBScheduleJob.SecurityRefreshdrgthnserverDRGTHN)} CompletedWithWarnings", output)
+    Threading.Thread.Sleep(500)
+    Dim mail = _hosts.Messages().Skip(before).Single(Function(m) m.Contains($"new-{suffix}@example.test"))
+    Dim password = Text.RegularExpressions.Regex.Match(Text.Encoding.UTF8.GetString(Convert.FromBase64String(Text.RegularExpressions.Regex.Split(mail, "\r?\n\r?\n")(1).Replace(vbCr, "").Replace(vbLf, ""))), "Password: (\w+)").Groups(1).Value
+    Using conn As New SqlConnection($"Data Source=127.0.0.1,{_db.Port};Initial Catalog={DatabaseFixture.Database};User ID=GALROREN_new{suffix};Password={password};Encrypt=False")
+      conn.Open()
+    End Using
+    Assert.True(CBool(Scalar("SELECT dbo.fn_IsRoleMember(@p0, 'db_operative')", "galroren_new" & suffix)))
+    Assert.False(CBool(Scalar("SELECT dbo.fn_IsRoleMember(@p0, 'galroren_users')", "galroren_left" & suffix)))
   End Sub
 
 End Class

@@ -6878,12 +6878,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_reportlist_row" LANGUAGE sql STABLE AS 
 $$;
 
 -- Silos/SalesOrderLine_SalesOrderLineInvoiceStatusID
-CREATE FUNCTION dbo."usp_processsalesorderline_salesorderlineinvoicestatusid"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_SalesOrderLineInvoiceStatusID', NULL, '@ClientInvoiceID=' || coalesce($1::text, 'NULL'));
-END $$;
 
 -- Silos/SalesOrderLine_ServiceContractTransferList
 CREATE TYPE dbo."usp_getsalesorderline_servicecontracttransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);
@@ -7227,12 +7221,6 @@ RETURNS SETOF dbo."usp_getsalesorderlinefile_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/SalesOrderLineFile_Import
-CREATE FUNCTION dbo."usp_processsalesorderlinefile_import"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLineFile_Import', NULL, NULL);
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderLineImport

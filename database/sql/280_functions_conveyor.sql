@@ -125,6 +125,7 @@ $$;
 -- Checks in the asset of an AssetCheckIn row (saved by usp_SaveAssetCheckIn from the conveyor's call):
 -- in Check In mode the asset is checked in through usp_ProcessSalesOrderLine_CheckIn, its line is put on
 -- the conveyor, and the row gets the lane it goes to; otherwise the row gets the error and the error lane.
+-- Called again on a row checked in (AssetCheckInFileImport, once its photos are stored), it marks it complete.
 CREATE FUNCTION dbo.usp_ProcessAssetCheckIn_Complete(INOUT AssetCheckinID integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 DECLARE
@@ -141,6 +142,10 @@ BEGIN
     SELECT * INTO r FROM dbo.AssetCheckIn c WHERE c.AssetCheckInID = usp_ProcessAssetCheckIn_Complete.AssetCheckinID;
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The asset check in % does not exist', usp_ProcessAssetCheckIn_Complete.AssetCheckinID;
+    END IF;
+    IF r.SalesOrderLineID IS NOT NULL THEN  -- checked in: AssetCheckInFileImport has stored its photos
+        UPDATE dbo.AssetCheckIn c SET IsComplete = true WHERE c.AssetCheckInID = r.AssetCheckInID;
+        RETURN;
     END IF;
     SELECT m.* INTO v_mode FROM dbo.Config c JOIN dbo.ConveyorMode m ON m.ConveyorModeID = c.ConveyorModeID ORDER BY c.ConfigID LIMIT 1;
     SELECT c.DeliveryPalletStockLocationName INTO v_pallet FROM dbo.Config c ORDER BY c.ConfigID LIMIT 1;
@@ -173,7 +178,7 @@ BEGIN
     v_status := dbo.fn_ConveyorStatusID(v_error, v_warning);
     UPDATE dbo.AssetCheckIn c SET LaneNo = v_lane, ErrorMessage = v_error, WarningMessage = v_warning,
         ShortErrorMessage = left(v_error, 50), ShortWarningMessage = left(v_warning, 50),
-        IsComplete = v_error IS NULL, SalesOrderLineID = v_lineid, AddedDateTime = coalesce(c.AddedDateTime, localtimestamp),
+        SalesOrderLineID = v_lineid, AddedDateTime = coalesce(c.AddedDateTime, localtimestamp),
         DeliveryPalletStockLocationName = v_pallet, FilterConveyorStatusID = v_status, IsNotSuccess = v_status <> 1,
         ConveyorStatusName = (SELECT s.ConveyorStatusName FROM dbo.ConveyorStatus s WHERE s.ConveyorStatusID = v_status),
         TrafficLightID = CASE v_status WHEN 1 THEN 1 WHEN 2 THEN 2 ELSE 3 END,

@@ -20,7 +20,7 @@ RETURNS SETOF dbo.usp_permissions_getdbuser_list_row LANGUAGE sql STABLE AS $$
            NOT r.IsSystem, u.OfficePhone, u.UserInitials, u.UserName, u.UserRoleID, r.UserRoleName, r.IsWebUser,
            CASE WHEN NOT u.IsActive OR u.IsUnauthorised THEN 3 WHEN u.IsNotVerified THEN 2 ELSE 1 END,
            c.clientname, u.HasTwoFactor, to_char(u.AddedDateTime, 'DD/MM/YYYY HH24:MI'), u.istestsystemuser,
-           false, u.IsActive AND u.EmailAddress IS NOT NULL, u.IsUnauthorised, u.IsActive AND NOT u.IsUnauthorised,
+           (u.IsActive AND u.EmailAddress IS NOT NULL) OR u.IsNotVerified, u.IsActive AND u.EmailAddress IS NOT NULL, u.IsUnauthorised, u.IsActive AND NOT u.IsUnauthorised,
            u.IsNotVerified,
            CASE WHEN NOT u.IsActive THEN 'Inactive' WHEN u.IsUnauthorised THEN 'Locked' WHEN u.IsNotVerified THEN 'Not Verified'
                 ELSE 'Active' END,

@@ -127,17 +127,58 @@ LANGUAGE sql AS $$
     UPDATE dbo.ConveyorOutput t SET ConveyorLaneID = $1 WHERE t.ID = $2 RETURNING t.ID
 $$;
 
--- Silos/RepatAssetAllOwner_RecipientList (job 643, the industry list): the active contacts of every client marked
--- all-owner recipients (external, each blind-copied), and the Config.RepatAssetCCEmailAddress copy (internal);
--- IsExternal: the external only. The copy address is seeded where none is set, so the list is never empty.
+-- Silos/RepatAssetAllOwner_RecipientList (job 643, the industry list): the list's own rows (RepatAssetAllOwner), the
+-- active contacts of every client marked all-owner recipients (external, each blind-copied) and the
+-- Config.RepatAssetCCEmailAddress copy (internal); IsExternal: the external only. The copy address is seeded where
+-- none is set, so the list is never empty.
 UPDATE dbo.Config SET RepatAssetCCEmailAddress = coalesce(nullif(RepatAssetCCEmailAddress, ''), 'repatriation@localhost');
 
 CREATE TYPE dbo."usp_getrepatassetallowner_recipientlist_row" AS ("emailaddress" text, "isbcc" boolean, "iscc" boolean, "displayname" text, "isexternal" boolean);
 CREATE FUNCTION dbo.usp_GetRepatAssetAllOwner_RecipientList(IsExternal boolean DEFAULT NULL)
 RETURNS SETOF dbo."usp_getrepatassetallowner_recipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT r.EmailAddress, r.IsBCC, r.IsCC, r.DisplayName, r.IsExternal FROM dbo.RepatAssetAllOwner r
+    WHERE r.EmailAddress IS NOT NULL AND ($1 IS NULL OR NOT $1 OR r.IsExternal)
+    UNION ALL
     SELECT k.EmailAddress, true, false, coalesce(k.ContactName, trim(coalesce(k.FirstName, '') || ' ' || coalesce(k.LastName, ''))), true
     FROM dbo.Contact k WHERE k.IsRepatAssetAllOwnerRecipient AND k.IsActive AND k.EmailAddress IS NOT NULL
     UNION ALL
-    SELECT f.RepatAssetCCEmailAddress, false, false, f.RepatAssetCCEmailAddress, false
+    SELECT f.RepatAssetCCEmailAddress, false, true, f.RepatAssetCCEmailAddress, false
     FROM dbo.Config f WHERE nullif(f.RepatAssetCCEmailAddress, '') IS NOT NULL AND NOT coalesce($1, false)
+$$;
+
+-- Silos/SalesOrderLineFile_Import (job 250 AssetCheckInFileImport, after it stored the conveyor's photos of each
+-- check-in as AssetCheckInFile rows): a checked-in line with no check-in photo takes the first photo of its
+-- completed conveyor check-in, as a photo taken later would (usp_ProcessSalesOrderLine_CheckInPhoto).
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLineFile_Import()
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE f record; n integer := 0;
+BEGIN
+    FOR f IN SELECT DISTINCT ON (c.SalesOrderLineID) c.SalesOrderLineID, x.FileRefID
+             FROM dbo.AssetCheckIn c JOIN dbo.AssetCheckInFile x ON x.AssetCheckInID = c.AssetCheckInID
+             JOIN dbo.SalesOrderLine l ON l.SalesOrderLineID = c.SalesOrderLineID
+             WHERE c.IsComplete AND l.FileRefID IS NULL
+             ORDER BY c.SalesOrderLineID, x.AssetCheckInFileID LOOP
+        PERFORM dbo.usp_ProcessSalesOrderLine_CheckInPhoto(filerefid => f.FileRefID, salesorderlineid => f.SalesOrderLineID);
+        n := n + 1;
+    END LOOP;
+    RAISE NOTICE '% check-in photo(s) imported', n;
+END $$;
+
+-- Silos/SalesOrderLine_SalesOrderLineInvoiceStatusID (ClientInvoiceEmailer, once the invoice is sent): each order
+-- line of the invoice's lines (same order and asset) is Fully Invoiced (3) when every invoice line of it is on a
+-- sent invoice, else Partially Invoiced (2).
+ALTER TABLE dbo.SalesOrderLine ADD COLUMN IF NOT EXISTS SalesOrderLineInvoiceStatusID integer;
+CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_SalesOrderLineInvoiceStatusID(ClientInvoiceID integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    UPDATE dbo.SalesOrderLine l SET ClientInvoiceID = $1, SalesOrderLineInvoiceStatusID = s.id,
+           SalesOrderLineInvoiceStatusName = CASE s.id WHEN 3 THEN 'Fully Invoiced' ELSE 'Partially Invoiced' END
+    FROM (SELECT o.SalesOrderLineID,
+                 CASE WHEN bool_and(coalesce(i.IsInvoiceSent, false)) THEN 3 ELSE 2 END AS id
+          FROM dbo.SalesOrderLine o
+          JOIN dbo.ClientInvoiceLine k ON k.SalesOrderID = o.SalesOrderID AND (k.AssetID = o.AssetID OR k.AssetSerialNo = o.AssetSerialNo)
+          LEFT JOIN dbo.ClientInvoice i ON i.ClientInvoiceID = k.ClientInvoiceID
+          WHERE EXISTS (SELECT 1 FROM dbo.ClientInvoiceLine x WHERE x.ClientInvoiceID = $1 AND x.SalesOrderID = o.SalesOrderID
+                        AND (x.AssetID = o.AssetID OR x.AssetSerialNo = o.AssetSerialNo))
+          GROUP BY o.SalesOrderLineID) s
+    WHERE l.SalesOrderLineID = s.SalesOrderLineID
 $$;

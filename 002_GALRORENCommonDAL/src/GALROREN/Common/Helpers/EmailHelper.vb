@@ -131,6 +131,8 @@ Namespace Global.GALROREN.Common.Helpers
             message.Subject = Subject
             message.Body = Body & If(isHtml, row.Field(Of String)(DAL.Silos.RemoteServer.Fields.EMAILSIGNATURE), "")
             message.IsBodyHtml = isHtml
+            ' SMTP lines end at 998 characters: a UTF-8 body goes quoted-printable, which wraps a long HTML body.
+            message.BodyEncoding = Text.Encoding.UTF8
             For Each attachment In _attachments
               message.Attachments.Add(New Attachment(New MemoryStream(attachment.Content), attachment.FileName))
             Next
