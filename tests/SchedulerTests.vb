@@ -236,7 +236,7 @@ Public Class SchedulerTests
 
     Dim output = RunScheduler()
 
-    Assert.Contains($"job {CInt(DBScheduleJob.SecurityRefreshdrgthnserverDRGTHN)} CompletedWithWarnings", output)
+    Assert.True(output.Contains($"job {CInt(DBScheduleJob.SecurityRefreshdrgthnserverDRGTHN)} CompletedWithWarnings"), output)
     Threading.Thread.Sleep(500)
     Dim mail = _hosts.Messages().Skip(before).Single(Function(m) m.Contains($"new-{suffix}@example.test"))
     Dim password = Text.RegularExpressions.Regex.Match(Text.Encoding.UTF8.GetString(Convert.FromBase64String(Text.RegularExpressions.Regex.Split(mail, "\r?\n\r?\n")(1).Replace(vbCr, "").Replace(vbLf, ""))), "Password: (\w+)").Groups(1).Value

@@ -161,7 +161,8 @@ BEGIN
     END IF;
 END $$;
 
--- Silos/DBUser_IsAllPasswordResetEmailPending and _PasswordResetEmailSent.
+-- Silos/DBUser_IsAllPasswordResetEmailPending and _PasswordResetEmailSent: the resets waiting to be e-mailed (to
+-- users with an e-mail address).
 CREATE FUNCTION dbo.usp_Permissions_GetDBUser_IsAllPasswordResetEmailPending()
 RETURNS TABLE (CompositeUserName text, DBUserID integer, DisplayName text, EmailAddress text, IsSQLServer boolean,
                IsWebPasswordResetRequest boolean, IsWebUser boolean, TemporaryPassword text, UserName text, ValidationCode text)
@@ -169,7 +170,7 @@ LANGUAGE sql STABLE AS $$
     SELECT u.UserName, u.DBUserID, u.DisplayName, u.EmailAddress, NOT r.IsWebUser, coalesce(u.IsWebPasswordResetRequest, false),
            r.IsWebUser, u.TemporaryPassword, u.UserName, u.ValidationCode
     FROM dbo.DBUser u JOIN dbo.DBUserRole r ON r.UserRoleID = u.UserRoleID
-    WHERE u.IsActive AND u.IsAllPasswordResetEmailPending
+    WHERE u.IsActive AND u.IsAllPasswordResetEmailPending AND u.EmailAddress IS NOT NULL
     ORDER BY u.DBUserID
 $$;
 
@@ -188,7 +189,7 @@ LANGUAGE sql STABLE AS $$
     SELECT u.UserName, u.DBUserID, u.DisplayName, u.EmailAddress, coalesce(u.IsAdminSignUp, false), coalesce(u.IsEmailAddressChanged, false),
            u.ValidationCode
     FROM dbo.DBUser u
-    WHERE u.IsActive AND u.IsNotVerified AND u.ValidationCode IS NOT NULL AND u.VerifyEmailSentDateTime IS NULL
+    WHERE u.IsActive AND u.IsNotVerified AND u.ValidationCode IS NOT NULL AND u.VerifyEmailSentDateTime IS NULL AND u.EmailAddress IS NOT NULL
     ORDER BY u.DBUserID
 $$;
 
