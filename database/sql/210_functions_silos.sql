@@ -2831,17 +2831,6 @@ RETURNS SETOF dbo."usp_getcontact_list_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/Contact_RepatAssetAllOwnerRecipientList
-CREATE TYPE dbo."usp_getcontact_repatassetallownerrecipientlist_row" AS ("clientname" text, "contactname" text, "emailaddress" text, "contactid" integer, "clientid" integer);
-CREATE FUNCTION dbo."usp_getcontact_repatassetallownerrecipientlist"()
-RETURNS SETOF dbo."usp_getcontact_repatassetallownerrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."contactname",
-           t."emailaddress",
-           t."contactid",
-           t."clientid"
-    FROM dbo."contact" t
-    ORDER BY t."contactid"
-$$;
 
 -- Silos/Contact_SimpleList
 CREATE TYPE dbo."usp_getcontact_simplelist_row" AS ("contactid" integer, "contactname" text, "isactive" boolean, "isstatementapprovalrecipient" boolean, "clientid" integer);

@@ -182,3 +182,13 @@ RETURNS void LANGUAGE sql AS $$
           GROUP BY o.SalesOrderLineID) s
     WHERE l.SalesOrderLineID = s.SalesOrderLineID
 $$;
+
+-- Silos/Contact_RepatAssetAllOwnerRecipientList (Repat Assets' Industry List Recipients): the contacts job 643 mails.
+CREATE TYPE dbo."usp_getcontact_repatassetallownerrecipientlist_row" AS ("clientname" text, "contactname" text, "emailaddress" text, "contactid" integer, "clientid" integer);
+CREATE FUNCTION dbo.usp_GetContact_RepatAssetAllOwnerRecipientList()
+RETURNS SETOF dbo."usp_getcontact_repatassetallownerrecipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = k.ClientID),
+           coalesce(k.ContactName, trim(coalesce(k.FirstName, '') || ' ' || coalesce(k.LastName, ''))), k.EmailAddress, k.ContactID, k.ClientID
+    FROM dbo.Contact k WHERE k.IsRepatAssetAllOwnerRecipient AND k.IsActive AND k.EmailAddress IS NOT NULL
+    ORDER BY k.ContactID
+$$;
