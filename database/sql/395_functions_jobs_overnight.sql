@@ -129,7 +129,7 @@ $$;
 
 -- Silos/RepatAssetAllOwner_RecipientList (job 643, the industry list): the list's own rows (RepatAssetAllOwner), the
 -- active contacts of every client marked all-owner recipients (external, each blind-copied) and the
--- Config.RepatAssetCCEmailAddress copy (internal); IsExternal: the external only. The copy address is seeded where
+-- Config.RepatAssetCCEmailAddress (internal, the mail's To); IsExternal: the external only. The copy address is seeded where
 -- none is set, so the list is never empty.
 UPDATE dbo.Config SET RepatAssetCCEmailAddress = coalesce(nullif(RepatAssetCCEmailAddress, ''), 'repatriation@localhost');
 
@@ -142,7 +142,7 @@ RETURNS SETOF dbo."usp_getrepatassetallowner_recipientlist_row" LANGUAGE sql STA
     SELECT k.EmailAddress, true, false, coalesce(k.ContactName, trim(coalesce(k.FirstName, '') || ' ' || coalesce(k.LastName, ''))), true
     FROM dbo.Contact k WHERE k.IsRepatAssetAllOwnerRecipient AND k.IsActive AND k.EmailAddress IS NOT NULL
     UNION ALL
-    SELECT f.RepatAssetCCEmailAddress, false, true, f.RepatAssetCCEmailAddress, false
+    SELECT f.RepatAssetCCEmailAddress, false, false, f.RepatAssetCCEmailAddress, false
     FROM dbo.Config f WHERE nullif(f.RepatAssetCCEmailAddress, '') IS NOT NULL AND NOT coalesce($1, false)
 $$;
 
