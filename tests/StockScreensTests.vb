@@ -99,7 +99,7 @@ Public Class StockScreensTests
   End Sub
 
   ''' <summary>
-  ''' Stock Analysis: the refresh job counts the in-stock assets of a cage; its percentages are fractions (the grid's
+  ''' Stock Analysis: the refresh job counts the in-stock assets of a cage, and those of a handling unit's cages on the handling unit; its percentages are fractions (the grid's
   ''' p2 format shows 1 as 100.00 %), and its unticked filters (contains assets, mixed status only, 100% approved) keep every cage.
   ''' </summary>
   <Fact>
@@ -108,13 +108,20 @@ Public Class StockScreensTests
     Dim locationId = CInt(RunSql(_db, "INSERT INTO dbo.Location (LocationName) VALUES ('Store ' || @p0) RETURNING LocationID", Guid.NewGuid().ToString("N").Substring(0, 6)))
     Dim cage = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, IsActive) VALUES (3, @p0, true) RETURNING StockLocationID", locationId))
     RunSql(_db, "INSERT INTO dbo.Asset (AssetSerialNo, IsInStock, StockCageStockLocationID) VALUES ('SA-' || @p0, true, @p0)", cage)
+    ' a handling unit's cages are counted on the handling unit's row (the one its stocktake opens from)
+    Dim unit = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, IsActive) VALUES (7, @p0, true) RETURNING StockLocationID", locationId))
+    Dim unitCage = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, IsActive, HandlingUnitStockLocationID) VALUES (3, @p0, true, @p1) RETURNING StockLocationID", locationId, unit))
+    RunSql(_db, "INSERT INTO dbo.Asset (AssetSerialNo, IsInStock, StockCageStockLocationID) SELECT 'SA-' || @p0 || '-' || n, true, @p0 FROM generate_series(1, 2) n", unitCage)
     Assert.True(dal.CalcStockLocation_StockAnalysisRefresh.Execute().Success)
 
     Dim list = dal.CalcStockLocation_StockAnalysis.Get(LocationID:=locationId)
     Assert.True(list.Success, list.ExtendedErrorMessage)
-    Dim row = list.Data.Rows.Cast(Of DataRow)().Single()
-    Assert.Equal(1, row.Field(Of Integer)(Silos.CalcStockLocation_StockAnalysis.Fields.ASSETCOUNT))
-    Assert.Equal(1D, Convert.ToDecimal(row(Silos.CalcStockLocation_StockAnalysis.Fields.OTHERSTATUSPERCENT)))
+    Dim rows = list.Data.Rows.Cast(Of DataRow)().ToDictionary(Function(r) r.Field(Of Integer)(Silos.CalcStockLocation_StockAnalysis.Fields.STOCKLOCATIONID))
+    Assert.Equal({cage, unit}.OrderBy(Function(i) i), rows.Keys.OrderBy(Function(i) i))
+    Assert.Equal(1, rows(cage).Field(Of Integer)(Silos.CalcStockLocation_StockAnalysis.Fields.ASSETCOUNT))
+    Assert.Equal(1D, Convert.ToDecimal(rows(cage)(Silos.CalcStockLocation_StockAnalysis.Fields.OTHERSTATUSPERCENT)))
+    Assert.Equal(2, rows(unit).Field(Of Integer)(Silos.CalcStockLocation_StockAnalysis.Fields.ASSETCOUNT))
+    Assert.True(rows(unit).Field(Of Boolean)(Silos.CalcStockLocation_StockAnalysis.Fields.ISHANDLINGUNIT))
   End Sub
 
   ''' <summary>Dates typed into the report screens' date pickers (Asset Storage Report's From and To Date) are their values.</summary>

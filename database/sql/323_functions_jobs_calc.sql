@@ -59,7 +59,7 @@ BEGIN
 END $$;
 
 -- Silos/CalcStockLocation_StockAnalysisRefresh (job 707) and CalcStockLocation_StockAnalysis (the Stock Analysis
--- screen): one row per stock cage holding assets in stock, with the share of them approved for destruction,
+-- screen): one row per handling unit, and per stock cage in none, holding assets in stock, with the share of them approved for destruction,
 -- for dispatch and the rest, and whether the cage is on an open stocktake.
 ALTER TABLE dbo.CalcStockLocation
     ADD COLUMN IF NOT EXISTS StockLocationID integer, ADD COLUMN IF NOT EXISTS StockLocationName text,
@@ -97,18 +97,19 @@ BEGIN
            a.destruction = a.assets, a.dispatch = a.assets, a.statuses > 1, s.StockLocationTypeID = 3, s.StockLocationTypeID = 7,
            a.lastprocessed, o.StocktakeID, o.StocktakeRef, o.StocktakeID IS NOT NULL, o.StocktakeID IS NULL
     FROM dbo.StockLocation s
-    JOIN (SELECT x.StockCageStockLocationID AS cage, count(*) AS assets, min(x.ConsignmentClientID) AS clientid,
+    JOIN (SELECT coalesce(c.HandlingUnitStockLocationID, c.StockLocationID) AS cage, count(*) AS assets, min(x.ConsignmentClientID) AS clientid,
                  min(x.AssetTypeID) AS typeid, min(x.AssetStatusID) AS statusid, count(DISTINCT x.AssetStatusID) AS statuses,
                  count(*) FILTER (WHERE x.IsDestructionApproved) AS destruction,
                  count(*) FILTER (WHERE NOT coalesce(x.IsDestructionApproved, false) AND x.DispatchApprovedStatusName IS NOT NULL) AS dispatch,
                  count(*) FILTER (WHERE x.LastProcessedDate IS NOT NULL) AS processed, max(x.LastProcessedDate) AS lastprocessed
-          FROM dbo.Asset x WHERE x.IsInStock AND x.StockCageStockLocationID IS NOT NULL GROUP BY x.StockCageStockLocationID) a ON a.cage = s.StockLocationID
+          FROM dbo.Asset x JOIN dbo.StockLocation c ON c.StockLocationID = x.StockCageStockLocationID
+          WHERE x.IsInStock GROUP BY 1) a ON a.cage = s.StockLocationID
     LEFT JOIN LATERAL (SELECT k.StocktakeID, k.StocktakeRef FROM dbo.StocktakeStockLocation ks JOIN dbo.Stocktake k ON k.StocktakeID = ks.StocktakeID
                        WHERE ks.StockLocationID = s.StockLocationID AND NOT coalesce(k.IsComplete, false) AND NOT coalesce(k.IsCancelled, false)
                        ORDER BY k.StocktakeID DESC LIMIT 1) o ON true;
     UPDATE dbo.CalcStockLocation SET CalcStockLocationStockAnalysisID = CalcStockLocationID;
     GET DIAGNOSTICS n = ROW_COUNT;
-    RAISE NOTICE '% stock cage(s) analysed', n;
+    RAISE NOTICE '% stock cage(s) and handling unit(s) analysed', n;
 END $$;
 
 CREATE FUNCTION dbo.usp_GetCalcStockLocation_StockAnalysis(ConsignmentClientID integer DEFAULT NULL, HasMixedStatus boolean DEFAULT NULL,
