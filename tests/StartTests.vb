@@ -81,6 +81,10 @@ Public Class StartTests
       Assert.Contains("Asset_List", items)
       Assert.Contains("DBUser_List", items)
       Assert.Contains("ChangePassword", items)
+      ' The login is recorded, so the security job does not take the user's database sessions for unauthorised ones.
+      Dim unauthorised = GALROREN.Common.Helpers.APSV.DataLayer.UnauthorisedSession.Get()
+      Assert.True(unauthorised.Success, unauthorised.ExtendedErrorMessage)
+      Assert.DoesNotContain(WFSV.CurrentUser.UserID, unauthorised.Data.AsEnumerable().Select(Function(r) r.Field(Of Integer?)(GALROREN.Common.DAL.Silos.UnauthorisedSession.Fields.DBUSERID)))
 
       ' A menu item whose screen is in the build opens it in the screen dock, its grid showing the
       ' rows the program saved through its own data layer.

@@ -111,6 +111,7 @@ Namespace Global.SecurityWebServiceStandIn
         ''' VerifyLoginModel in, VerifyLoginResult out. The password is right when PostgreSQL accepts it for the
         ''' user's login role (AppNamespace_UserName). A user whose row has HasTwoFactor gets
         ''' IsTwoFactorAccessCodeRequired until a valid access code comes with the call, unless the device is trusted.
+        ''' A login that needs no more is recorded through usp_Permissions_ProcessLogin, as the user.
         ''' </summary>
         Private Function VerifyLogin(model As JObject) As Object
             Dim userName As String = Text(model, "UserName")
@@ -142,6 +143,15 @@ Namespace Global.SecurityWebServiceStandIn
                     End If
                 End If
 
+                If Not isCodeRequired Then
+                    ' the login is recorded (and a device the user trusts kept), so the security job does not take the
+                    ' user's database sessions for ones reached another way
+                    Execute(conn, "SELECT dbo.usp_permissions_processlogin(dbuserid => @dbuserid, processid => @processid, devicename => @devicename, istrustdevice => @istrustdevice, twofactortypeid => @twofactortypeid)",
+                            P("dbuserid", NpgsqlDbType.Integer, dbUserID), P("processid", NpgsqlDbType.Integer, Int(model, "ProcessID")),
+                            P("devicename", NpgsqlDbType.Text, Text(model, "DeviceName")),
+                            P("istrustdevice", NpgsqlDbType.Boolean, String.Equals(Text(model, "IsTrustDevice"), "true", StringComparison.OrdinalIgnoreCase)),
+                            P("twofactortypeid", NpgsqlDbType.Integer, Int(model, "TwoFactorTypeID")))
+                End If
                 Console.WriteLine($"VerifyLogin {userName}: DBUserID {dbUserID}{If(isCodeRequired, ", access code required", "")}")
                 Return New With {
                     .DBUserID = CType(dbUserID, Integer?),
