@@ -8385,23 +8385,6 @@ RETURNS SETOF dbo."usp_getstocklocationmovement_itemstocklocationlist_row" LANGU
     ORDER BY t."stocklocationmovementid"
 $$;
 
--- Silos/StockLocationMovement_PickListList
-CREATE TYPE dbo."usp_getstocklocationmovement_picklistlist_row" AS ("addedtext" text, "fromlocationname" text, "fromstocklocationstocklocationname" text, "itemstocklocationname" text, "movementid" integer, "movementtypename" text, "picklistid" integer, "tolocationname" text, "tostocklocationstocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocationmovement_picklistlist"("picklistid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocationmovement_picklistlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedtext",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationstocklocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
-           t."movementid",
-           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
-           t."picklistid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationstocklocationid")
-    FROM dbo."stocklocationmovement" t
-    ORDER BY t."stocklocationmovementid"
-$$;
-
 -- Silos/StockLocationMovement_ReportList
 CREATE TYPE dbo."usp_getstocklocationmovement_reportlist_row" AS ("addedbyuid" integer, "addedbyuserinitials" text, "addeddate" date, "addeddatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "dispatchorderno" integer, "fromhandlingunitstocklocationname" text, "fromlocationid" integer, "fromlocationname" text, "fromstocklocationstocklocationid" integer, "fromstocklocationstocklocationname" text, "isinternal" boolean, "itemstocklocationname" text, "itemstocklocationtypeid" integer, "itemstocklocationtypename" text, "movementtypeid" integer, "movementtypename" text, "picklistref" text, "stockcageownerclientid" integer, "stockcageownerclientname" text, "stocktakeref" text, "tohandlingunitstocklocationname" text, "tolocationid" integer, "tolocationname" text, "tostocklocationstocklocationid" integer, "tostocklocationstocklocationname" text);
 CREATE FUNCTION dbo."usp_getstocklocationmovement_reportlist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "fromhandlingunitstocklocationname" text DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "fromstocklocationstocklocationid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "itemstocklocationname" text DEFAULT NULL, "itemstocklocationtypeid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "picklistref" text DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stocktakeref" text DEFAULT NULL, "tohandlingunitstocklocationname" text DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "tostocklocationstocklocationid" integer DEFAULT NULL)

@@ -5,15 +5,22 @@
 -- 2 Complete, 3 Cancelled; item status 1 Expected, 2 Unexpected, 3 Missing, 6 Pending. Messages starting
 -- with '*' are shown to the user. 210_functions_silos.sql leaves these procedures to this file.
 
+-- What each stocktake type is (the details screen shows its tabs by these).
+UPDATE dbo.stocktaketype t SET isstocklocation = t.stocktaketypeid = 1, isassetaudit = t.stocktaketypeid = 4,
+    isnotassetaudit = t.stocktaketypeid <> 4;
+
 CREATE FUNCTION dbo.usp_SaveStockTake(locationid integer DEFAULT NULL, INOUT stocktakeid integer DEFAULT NULL,
         stocktaketypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 BEGIN
     IF coalesce($2, 0) = 0 THEN
-        INSERT INTO dbo.stocktake AS t (stocktakestatusid, stocktakedate, isnotcancelled) VALUES (1, current_date, true)
+        INSERT INTO dbo.stocktake AS t (stocktakestatusid, stocktakedate, isnotcancelled, hasnostocktakeassetaudit, hasnostocktakeassetauditimport)
+        VALUES (1, current_date, true, true, true)
         RETURNING t.stocktakeid INTO usp_SaveStockTake.stocktakeid;
     END IF;
     UPDATE dbo.stocktake t SET locationid = $1, stocktaketypeid = $3, consignmentclientid = $4, stocktakeref = 'ST' || t.stocktakeid,
+        isassetaudit = coalesce($3 = 4, false), isnotassetaudit = NOT coalesce($3 = 4, false),
+        isstockcageassetwithoutresort = coalesce($3 = 3, false), isdispatchpalletassetwithresort = coalesce($3 = 5, false),
         stocktakefullref = 'ST' || t.stocktakeid, stocktakefullname = 'ST' || t.stocktakeid || ' ' || to_char(t.stocktakedate, 'DD/MM/YYYY')
     WHERE t.stocktakeid = usp_SaveStockTake.stocktakeid;
 END $$;
@@ -123,6 +130,7 @@ BEGIN
     UPDATE dbo.stocktakeasset s SET assetserialno = a.assetserialno, assetmodelid = coalesce($2, a.assetmodelid), assettypeid = a.assettypeid,
         badgeclientid = $4, labelclientid = $5, manufacturerid = $6, manufacturerserialno = $7, manufactureyear = $8, moduleserialno = $9,
         filerefid = $12, stocklocationid = l.stocklocationid, addeddatetime = localtimestamp,
+        addedbyuserinitials = (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID()),
         consignmentclientid = a.consignmentclientid, assetstatusid = a.assetstatusid, webuid = $15,
         resortstocklayerstocklocationfullname = CASE WHEN nullif($13, '') IS NOT NULL THEN $13 || ' - L' || $14 END,
         hasresort = nullif($13, '') IS NOT NULL, hasnoresort = nullif($13, '') IS NULL

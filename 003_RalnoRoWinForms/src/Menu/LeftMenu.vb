@@ -228,6 +228,7 @@ Namespace Menu
 
         Public Overrides Sub ApplyFullAccess()
             Me.Enabled = True
+            Me.Visible = True ' shown again after a modal screen hid it
         End Sub
 
         Public Overrides Sub ApplyReadOnly()

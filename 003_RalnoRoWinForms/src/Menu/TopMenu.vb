@@ -202,6 +202,7 @@ Public Partial Class TopMenu
 
     Public Overrides Sub ApplyFullAccess()
         Enabled = True
+        Visible = True ' shown again after a modal screen hid it
     End Sub
     ''' <summary>
     ''' Read-only disables the whole menu, so no item can be picked.
