@@ -25,7 +25,7 @@ Public Class LoggedInWindow
     Models.AppInstance.ApplyLocalSettings(MAINFORMSV.AppInstances)
     Dim loaded As New ManualResetEventSlim()
     _ui = New Thread(Sub()
-                       Form = New GALROREN.Main.Screens.MainForm()
+                       Form = StartTests.ProgramMainForm() ' the window the screens call (My.Forms.MainForm)
                        Form.Show()
                        loaded.Set()
                        Application.Run(Form)

@@ -141,7 +141,7 @@ Public Class StartTests
   ''' The window the program starts with and its screens call: My.Forms.MainForm of the program
   ''' (its My.MyProject is Friend), made on the calling (UI) thread as the program makes it.
   ''' </summary>
-  Private Shared Function ProgramMainForm() As GALROREN.Main.Screens.MainForm
+  Friend Shared Function ProgramMainForm() As GALROREN.Main.Screens.MainForm
     Dim flags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
     Dim forms = GetType(GALROREN.Main.Screens.MainForm).Assembly.GetType("GALROREN.Main.Screens.My.MyProject").GetProperty("Forms", flags).GetValue(Nothing)
     Return CType(forms.GetType().GetProperty("MainForm").GetValue(forms), GALROREN.Main.Screens.MainForm)

@@ -1,0 +1,174 @@
+' Transfer lists and stocktakes (issue 18) driven through their own screens in the logged-in program window
+' (LoggedInWindow of SecurityScreensTests): the screens' buttons open their editors, the editors' fields take
+' the names a scanner would type, and a refused step shows the procedure's message in the program's box.
+Imports System.Windows.Forms
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.Helpers
+Imports GALROREN.Main.Screens
+Imports RalnoRo.WinForms.Base
+Imports Xunit
+Imports Btn = RalnoRo.WinForms.Controls.Buttons.Button
+
+<Collection("database")>
+Public Class StocktakeTests
+  Implements IClassFixture(Of LoggedInWindow)
+
+  Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+  Private ReadOnly _dal As AppDBService
+
+  Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    window.LogIn(db)
+    _form = window.Form
+    _dal = APSV.DataLayer
+  End Sub
+
+  ''' <summary>A new two-layer cage at location 1 holding a checked-in asset of that serial; gives the cage's name.</summary>
+  Private Function CagedAsset(serialNo As String) As String
+    Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Dim cage = _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1)
+    Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.ReturnValue, AssetSerialNo:=serialNo, StockCageStockLocationName:="C" & cage.ReturnValue, StockLayerStockLocationName:="1")
+    Assert.True(line.Success, line.ExtendedErrorMessage)
+    Assert.True(_dal.SalesOrder_CalcTotals.Execute(order.ReturnValue, Nothing, Nothing, Nothing, False, Nothing).Success) ' as the check-in screen does
+    Return "C" & cage.ReturnValue
+  End Function
+
+  <Fact>
+  Public Sub TransferListTakesItsCageAcrossAndRefusesTheSameCageTwice()
+    Dim cage = CagedAsset("TL-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+    Dim list = _dal.PickList.Save(Nothing, 1, 2, Nothing, Nothing, Nothing, Nothing)
+    Dim screen = OpenScreen(Of PickList.Details.Fields)(GetType(PickList.Details.Configuration), New PickList.Details.SpawnParameters With {.PickListID = list.ReturnValue})
+
+    Ui.OnUI(_form, Function()
+                     screen.Tabs.SelectTab(screen.PickListItemTab) ' Transfer Items
+                     Return True
+                   End Function)
+    Dim add = OpenDialog(Of PickListItem.Editor.Fields)(screen.PickListItem_AddPickListItemButton)
+    Type(add.ItemStockLocationNameTextBox, cage)
+    Assert.Null(Press(add.MainSaveButton))
+    Type(add.ItemStockLocationNameTextBox, cage)
+    Assert.Contains($"'{cage}' is already on this Transfer List", Press(add.MainSaveButton))
+    CloseDialog()
+    Assert.Null(Press(screen.PickList_ConfirmButton))
+
+    Dim received = OpenDialog(Of PickListItem_Received.Editor.Fields)(screen.PickListItem_AddPickListItem_ReceivedButton)
+    Type(received.ItemStockLocationNameTextBox, cage)
+    Assert.Null(Press(received.MainSaveButton))
+    CloseDialog()
+    Assert.Null(Press(screen.PickList_CompleteButton))
+
+    _dal.ExpireAllCache()
+    Assert.Equal("Complete", _dal.PickList.Get(list.ReturnValue).Data.Rows(0).Field(Of String)(Silos.PickList.Fields.PICKLISTSTATUSNAME))
+    Dim moved = _dal.StockLocation_SimpleList.Get(CInt(cage.Substring(1)), False, Nothing).Data.Rows(0)
+    Assert.Equal(2, moved.Field(Of Integer)(Silos.StockLocation_SimpleList.Fields.LOCATIONID))
+  End Sub
+
+  <Fact>
+  Public Sub StocktakeCompletesOnlyOnceItsCageIsAndAScannedAssetIsRefusedAgain()
+    Dim serial = "STK-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim cage = CagedAsset(serial)
+    CagedAsset(serial & "-B") ' another cage, not on the stocktake
+    Dim stocktake = _dal.StockTake.Save(1, Nothing, 3, Nothing)
+    Dim line = _dal.StocktakeStockLocation_StockCage.Save(stocktake.ReturnValue, Nothing, cage)
+    Assert.True(line.Success, line.ExtendedErrorMessage)
+    Dim screen = OpenScreen(Of Stocktake.Details.Fields)(GetType(Stocktake.Details.Configuration), New Stocktake.Details.SpawnParameters With {.StocktakeID = stocktake.ReturnValue})
+
+    Dim scan = OpenDialog(Of StocktakeAsset.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(StocktakeAsset.Editor.Configuration), New StocktakeAsset.Editor.SpawnParameters With {.StocktakeID = stocktake.ReturnValue, .StocktakeStockLocationID = line.ReturnValue}))
+    Type(scan.AssetSerialNoTextBox, serial)
+    Assert.Null(Press(scan.MainSaveButton))
+    Type(scan.AssetSerialNoTextBox, serial)
+    Assert.Contains($"Asset '{serial}' has been scanned already", Press(scan.MainSaveButton))
+    CloseDialog()
+    _dal.ExpireAllCache()
+    Dim assets = _dal.StocktakeAsset_FullList.Get(False, False, Nothing, stocktake.ReturnValue, Nothing, cage).Data
+    Assert.Equal({"Expected"}, assets.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StocktakeAsset_FullList.Fields.STOCKTAKEITEMSTATUSNAME)))
+
+    Assert.Contains("must be complete first", Press(screen.CompleteStocktakeButton, "Yes"))
+    Dim complete = OpenDialog(Of StocktakeStockLocation_StockCageComplete.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(StocktakeStockLocation_StockCageComplete.Editor.Configuration), New StocktakeStockLocation_StockCageComplete.Editor.SpawnParameters With {.StocktakeStockLocationID = line.ReturnValue}))
+    Press(complete.MainSaveButton, "Yes")
+    If App.MainForm.CurrentDialog IsNot Nothing Then CloseDialog()
+    Assert.Null(Press(screen.CompleteStocktakeButton, "Yes"))
+    _dal.ExpireAllCache()
+    Assert.True(_dal.StockTake.Get(stocktake.ReturnValue).Data.Rows(0).Field(Of Boolean)(Silos.StockTake.Fields.ISCOMPLETE))
+  End Sub
+
+  Private Function OpenScreen(Of TFields)(configuration As Type, spawn As RalnoRo.WinForms.Interfaces.ISpawnParameters) As TFields
+    Ui.OnUI(_form, Function()
+                     App.MainForm.OpenScreen(configuration, spawn, False)
+                     Return True
+                   End Function)
+    Dim fields As Object = Nothing
+    Ui.WaitUntil(Function() Ui.OnUI(_form, Function()
+                                             fields = TryCast(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)?.Configuration.Fields
+                                             Return TypeOf fields Is TFields
+                                           End Function), configuration.FullName)
+    Return CType(fields, TFields)
+  End Function
+
+  ''' <summary>Opens a dialog by a screen's button (or a call as the screen makes it) and waits for its fields.</summary>
+  Private Function OpenDialog(Of TFields)(button As Btn) As TFields
+    Return OpenDialog(Of TFields)(Sub() button.ButtonControl.PerformClick())
+  End Function
+
+  Private Function OpenDialog(Of TFields)(open As Action) As TFields
+    _form.BeginInvoke(open)
+    Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
+    Ui.WaitUntil(Function()
+                   dialog = App.MainForm.CurrentDialog
+                   Return dialog IsNot Nothing AndAlso TypeOf dialog.Configuration.Fields Is TFields AndAlso dialog.IsHandleCreated AndAlso Ui.OnUI(Of Boolean)(dialog, Function() dialog.Visible)
+                 End Function, GetType(TFields).FullName)
+    Return CType(CObj(dialog.Configuration.Fields), TFields)
+  End Function
+
+  Private Sub CloseDialog()
+    Dim dialog = App.MainForm.CurrentDialog
+    Ui.OnUI(dialog, Function()
+                      dialog.Close()
+                      Return True
+                    End Function)
+    Ui.WaitUntil(Function() App.MainForm.CurrentDialog Is Nothing, "the dialog to close")
+  End Sub
+
+  Private Sub Type(box As RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox, text As String)
+    Ui.OnUI(_form, Function()
+                     box.Value = text
+                     Return True
+                   End Function)
+  End Sub
+
+  ''' <summary>
+  ''' Presses a button as a click does, answers its question boxes with the answer given, and gives the text of the
+  ''' first other message box it shows (closed once read), or Nothing when none comes before the program is idle.
+  ''' </summary>
+  Private Function Press(button As Btn, Optional answer As String = Nothing) As String
+    Ui.WaitUntil(Function() Ui.OnUI(_form, Function() CType(button.ButtonControl, Control).Enabled), button.Name & " enabled")
+    Dim done As New Threading.ManualResetEventSlim()
+    _form.BeginInvoke(New Action(Sub()
+                                   button.ButtonControl.PerformClick()
+                                   done.Set()
+                                 End Sub))
+    Dim shown As String = Nothing
+    While shown Is Nothing
+      Dim box = Ui.OnUI(_form, Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name.Contains("MessageBox")))
+      If box Is Nothing Then
+        If done.Wait(200) AndAlso Ui.OnUI(_form, Function() Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name.Contains("MessageBox"))) Then Exit While
+        Continue While
+      End If
+      Dim text = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(box))
+      Dim yes = Ui.OnUI(box, Function() Descendants(box).OfType(Of System.Windows.Forms.Button)().FirstOrDefault(Function(b) answer IsNot Nothing AndAlso b.Text.Replace("&", "") = answer))
+      If yes IsNot Nothing Then
+        box.BeginInvoke(New Action(AddressOf yes.PerformClick))
+      Else
+        shown = text
+        box.BeginInvoke(New Action(AddressOf box.Close))
+      End If
+      Ui.WaitUntil(Function() box.IsDisposed OrElse Not Ui.OnUI(_form, Function() box.Visible), "the message box to close")
+    End While
+    done.Wait(TimeSpan.FromSeconds(60))
+    Return shown
+  End Function
+
+  Private Shared Function Descendants(c As Control) As IEnumerable(Of Control)
+    Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendants(x)))
+  End Function
+
+End Class
