@@ -7626,18 +7626,6 @@ RETURNS SETOF dbo."usp_getservicecontract_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/ServiceContract
-CREATE FUNCTION dbo."usp_saveservicecontract"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "notes" text DEFAULT NULL, INOUT "servicecontractid" integer DEFAULT NULL, "servicecontractname" text DEFAULT NULL, "servicetypeid" integer DEFAULT NULL, "isdefault" boolean DEFAULT NULL, "storeafterdays" integer DEFAULT NULL, "isallassetmodel" boolean DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $5 IS NULL OR $5 = 0 THEN
-        INSERT INTO dbo."servicecontract" AS t ("assettypeid", "clientid", "isactive", "notes", "servicecontractname", "servicetypeid", "isdefault", "storeafterdays", "isallassetmodel") VALUES ($1, $2, coalesce($3, false), $4, $6, $7, coalesce($8, false), $9, coalesce($10, false)) RETURNING t."servicecontractid" INTO "usp_saveservicecontract"."servicecontractid";
-    ELSE
-        UPDATE dbo."servicecontract" AS t SET "assettypeid" = $1, "clientid" = $2, "isactive" = coalesce($3, false), "notes" = $4, "servicecontractname" = $6, "servicetypeid" = $7, "isdefault" = coalesce($8, false), "storeafterdays" = $9, "isallassetmodel" = coalesce($10, false) WHERE t."servicecontractid" = $5;
-    END IF;
-END $$;
-
--- Silos/ServiceContract
 CREATE FUNCTION dbo."usp_deleteservicecontract"("servicecontractid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column

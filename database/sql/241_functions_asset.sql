@@ -48,6 +48,7 @@ BEGIN
             instockstocklocationname = dbo.stocklocation_fullname(v_layer), hascheckinphoto = x.filerefid IS NOT NULL,
             assetstatusid = (SELECT a.assetstatusid FROM dbo.asset a WHERE a.assetid = x.assetid)
         WHERE x.salesorderlineid = l.salesorderlineid;
+        PERFORM dbo.usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals(salesorderlineid => l.salesorderlineid); -- its processing steps
         IF v_cage IS NOT NULL THEN PERFORM dbo.stocklocation_calctotals(v_cage); END IF;
         IF v_oldcage IS DISTINCT FROM v_cage AND v_oldcage IS NOT NULL THEN PERFORM dbo.stocklocation_calctotals(v_oldcage); END IF;
     END LOOP;
@@ -171,17 +172,18 @@ END $$;
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals(isovernight boolean DEFAULT NULL, salesorderlineid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
+    -- one line, or every checked-in line (the overnight job sends none)
     INSERT INTO dbo.assetserviceitem (salesorderlineid, serviceitemid, serviceitemtypeid, servicecontractid, assetserialno, assetmodelid,
             assettypeid, consignmentclientid, serviceitemfullname, isinstock)
     SELECT x.salesorderlineid, i.serviceitemid, i.serviceitemtypeid, i.servicecontractid, x.assetserialno, x.assetmodelid, x.assettypeid,
            x.consignmentclientid, i.serviceitemname, coalesce(x.isinstock, false)
     FROM dbo.salesorderline x JOIN dbo.serviceitem i ON i.servicecontractid = x.servicecontractid AND coalesce(i.isactive, true)
-    WHERE x.salesorderlineid = $2 AND x.checkedindate IS NOT NULL
+    WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL
       AND NOT EXISTS (SELECT 1 FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid AND s.serviceitemid = i.serviceitemid)
-    ORDER BY i.sortorder, i.serviceitemid;
+    ORDER BY x.salesorderlineid, i.sortorder, i.serviceitemid;
     UPDATE dbo.assetserviceitem s SET islast = s.assetserviceitemid = (SELECT max(t.assetserviceitemid) FROM dbo.assetserviceitem t
-        WHERE t.salesorderlineid = $2)
-    WHERE s.salesorderlineid = $2;
+        WHERE t.salesorderlineid = s.salesorderlineid)
+    WHERE ($2 IS NULL OR s.salesorderlineid = $2);
     UPDATE dbo.salesorderline x SET
         nextassetserviceitemid = (SELECT min(s.assetserviceitemid) FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid
             AND s.processeddatetime IS NULL),
@@ -191,10 +193,10 @@ BEGIN
         processingcompletecount = (SELECT count(*)::int FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid
             AND s.processeddatetime IS NOT NULL),
         canbeprocessed = x.checkedindate IS NOT NULL
-    WHERE x.salesorderlineid = $2;
+    WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL;
     UPDATE dbo.asset a SET assetstatusid = CASE WHEN x.hasprocessingcomplete THEN 15 ELSE a.assetstatusid END,
         lastprocesseddatetime = x.processeddatetime, lastprocesseddate = x.processeddatetime::date
-    FROM dbo.salesorderline x WHERE x.salesorderlineid = $2 AND a.assetid = x.assetid;
+    FROM dbo.salesorderline x WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL AND a.assetid = x.assetid;
 END $$;
 
 CREATE FUNCTION dbo.usp_SaveAssetServiceItem(INOUT assetserviceitemid integer DEFAULT NULL, notes text DEFAULT NULL,

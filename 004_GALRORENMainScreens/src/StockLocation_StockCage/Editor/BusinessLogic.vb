@@ -1526,6 +1526,11 @@ GeneralHelpers.ExactMatch(.IsStockCageRepatriationCheckBox.IsChecked, True)
                     .StockCageAssetStatusIDComboBox.ControlPermissions.ResetState()
                     .StockCageServiceContractIDComboBox.ControlPermissions.ResetState()
                     .StockCageModelGroupIDComboBox.ControlPermissions.ResetState()
+                    ' The consignment client and the three tick boxes are inputs (their changes drive the rules below).
+                    .ConsignmentClientIDComboBox.ControlPermissions.ResetState()
+                    .IsInternalCheckBox.ControlPermissions.ResetState()
+                    .IsStockCageForeignAssetCheckBox.ControlPermissions.ResetState()
+                    .IsStockCageRepatriationCheckBox.ControlPermissions.ResetState()
                     ' Worked example: with Internal checked, the asset type, asset model, asset
                     ' status, failure category, model group and service contract are all locked.
                     ' The layer count stays open unless the asset type is a gas regulator.
@@ -1591,6 +1596,10 @@ GeneralHelpers.ExactMatch(.IsStockCageRepatriationCheckBox.IsChecked, True)
                     .StockCageAssetStatusIDComboBox.ControlPermissions.ApplyPermissionType()
                     .StockCageServiceContractIDComboBox.ControlPermissions.ApplyPermissionType()
                     .StockCageModelGroupIDComboBox.ControlPermissions.ApplyPermissionType()
+                    .ConsignmentClientIDComboBox.ControlPermissions.ApplyPermissionType()
+                    .IsInternalCheckBox.ControlPermissions.ApplyPermissionType()
+                    .IsStockCageForeignAssetCheckBox.ControlPermissions.ApplyPermissionType()
+                    .IsStockCageRepatriationCheckBox.ControlPermissions.ApplyPermissionType()
                     .MainSaveButton.ControlPermissions.ApplyPermissionType()
 
                 End With
