@@ -46,6 +46,12 @@ BEGIN
         UPDATE dbo.salesorderline x SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
             isinstock = v_layer IS NOT NULL, stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
             instockstocklocationname = dbo.stocklocation_fullname(v_layer), hascheckinphoto = x.filerefid IS NOT NULL,
+            stocklocationfullname = dbo.stocklocation_fullname(v_layer), isallinstock = v_layer IS NOT NULL,
+            assettypename = (SELECT y.assettypename FROM dbo.assettype y WHERE y.assettypeid = x.assettypeid),
+            assetmodelname = (SELECT y.assetmodelname FROM dbo.assetmodel y WHERE y.assetmodelid = x.assetmodelid),
+            servicetypeid = (SELECT y.servicetypeid FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
+            servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
+            compositeownerclientid = coalesce(x.ownerclientid, x.suggestedownerclientid, x.compositeownerclientid),
             assetstatusid = (SELECT a.assetstatusid FROM dbo.asset a WHERE a.assetid = x.assetid)
         WHERE x.salesorderlineid = l.salesorderlineid;
         PERFORM dbo.usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals(salesorderlineid => l.salesorderlineid); -- its processing steps
@@ -208,7 +214,11 @@ BEGIN
     UPDATE dbo.assetserviceitem s SET serviceitemnotes = $2, serviceitemshortnotes = left($2, 50), repairsuccessynanswerid = $3,
         softwarecode = $4, posttestresulttext = $5, pretestresulttext = $6, compositefailurecode = $7,
         processeddatetime = localtimestamp, processedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
-        assetserviceitemstatusname = CASE WHEN nullif($7, '') IS NOT NULL THEN 'Critical Fail' WHEN $3 IS NOT NULL THEN 'Pass After Repair' ELSE 'Pass' END
+        assetserviceitemstatusname = CASE WHEN f.iscritical THEN 'Critical Fail' WHEN $3 IS NOT NULL THEN 'Pass After Repair'
+            WHEN f.failurecategoryid IS NULL OR f.ispass THEN 'Pass' ELSE 'Non Critical Fail' END
+    FROM (SELECT 1) one LEFT JOIN LATERAL (SELECT c.* FROM dbo.usp_GetFailureCategory_ByServiceItem(nullif($7, ''),
+        (SELECT t.serviceitemid FROM dbo.assetserviceitem t WHERE t.assetserviceitemid = $1)) b
+        JOIN dbo.failurecategory c ON upper(b.compositefailurecode) IN (upper(c.compositefailurecode), upper(c.failurecode)) LIMIT 1) f ON nullif($7, '') IS NOT NULL
     WHERE s.assetserviceitemid = $1;
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The processing step % does not exist', $1;

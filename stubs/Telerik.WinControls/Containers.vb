@@ -101,6 +101,25 @@ Namespace Telerik.WinControls.UI
 
         Public ReadOnly Property FormElement As RadFormElement
         Public Property ThemeName As String
+
+        ' A modal form closes once the handler that gave it its result has returned, as on Windows (Mono closes it
+        ' at once, before the rest of that handler has run: an editor's PostSave came after its ScreenClosed).
+        Public Shadows Property DialogResult As DialogResult
+            Get
+                Return MyBase.DialogResult
+            End Get
+            Set(value As DialogResult)
+                If Modal AndAlso value <> DialogResult.None AndAlso IsHandleCreated Then
+                    BeginInvoke(New Action(Of DialogResult)(AddressOf SetDialogResult), value)
+                Else
+                    SetDialogResult(value)
+                End If
+            End Set
+        End Property
+
+        Private Sub SetDialogResult(value As DialogResult)
+            MyBase.DialogResult = value
+        End Sub
     End Class
 
     Public Class RadButton
