@@ -164,3 +164,80 @@ Public Class AssetAreaEditorTests
   End Sub
 
 End Class
+
+' Processing and Add Stock Cage through their own dialogs, opened in the logged-in program's window as their
+' lists open them; the rows are read back through the data layer.
+<Collection("database")>
+Public Class AssetFlowScreensTests
+  Implements IClassFixture(Of LoggedInWindow)
+
+  Private ReadOnly _dal As AppDBService
+  Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+
+  Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    window.LogIn(db)
+    _form = window.Form
+    _dal = db.NewDataLayer()
+    Assert.True(_dal.OpenConn($"127.0.0.1,{db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), _dal.DBConnection.ConnectionError)
+  End Sub
+
+  Private Function OpenDialog(Of TFields)(configurationType As Type, spawn As RalnoRo.WinForms.Interfaces.ISpawnParameters) As RalnoRo.WinForms.Layout.Screens.DialogForm
+    _form.BeginInvoke(New Action(Sub() RalnoRo.WinForms.Base.App.MainForm.OpenDialog(configurationType, spawn)))
+    Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
+    Ui.WaitUntil(Function()
+                   dialog = RalnoRo.WinForms.Base.App.MainForm.CurrentDialog
+                   Return dialog IsNot Nothing AndAlso TypeOf dialog.Configuration.Fields Is TFields AndAlso dialog.IsHandleCreated AndAlso Ui.OnUI(Of Boolean)(dialog, Function() dialog.Visible)
+                 End Function, configurationType.FullName)
+    Return dialog
+  End Function
+
+  ''' <summary>A step saved in its editor (a result code of its step type) is counted on its order line once the
+  ''' editor closes: no next step, one processed, processing complete.</summary>
+  <Fact>
+  Public Sub SavedProcessingStepIsCountedOnTheOrderLine()
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim contract = _dal.ServiceContract.Save(3, Nothing, True, Nothing, Nothing, "AFS " & tag, 3, False, Nothing, True)
+    Assert.True(_dal.ServiceItem.Save(contract.ReturnValue, Nothing, "Visual", 1, False, False, False, Nothing, Nothing, True, Nothing).Success)
+    Assert.True(_dal.FailureCategory.Save(Nothing, Nothing, "Pass " & tag, "P" & tag, True, 1, False, False, False).Success)
+    Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.ReturnValue, AssetSerialNo:="AFS-" & tag, ServiceContractID:=contract.ReturnValue)
+    Assert.True(line.Success, line.ExtendedErrorMessage)
+    Assert.True(_dal.SalesOrder_CalcTotals.Execute(order.ReturnValue, Nothing, Nothing, Nothing, False, Nothing).Success) ' as check-in does
+    Dim stepID = _dal.AssetServiceItem_List.Get(Nothing, line.ReturnValue).Data.Rows(0).Field(Of Integer)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMID)
+    Assert.Equal(stepID, _dal.SalesOrderLine_AssetServiceItem.Get(line.ReturnValue).Data.Rows(0).Field(Of Integer?)(Silos.SalesOrderLine_AssetServiceItem.Fields.NEXTASSETSERVICEITEMID))
+
+    Dim dialog = OpenDialog(Of GALROREN.Main.Screens.AssetServiceItem.Editor.Fields)(GetType(GALROREN.Main.Screens.AssetServiceItem.Editor.Configuration),
+                   New GALROREN.Main.Screens.AssetServiceItem.Editor.SpawnParameters With {.AssetServiceItemID = stepID})
+    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.AssetServiceItem.Editor.Fields)
+    Ui.OnUI(dialog, Function()
+                      fields.CompositeFailureCodeTextBox.Value = "P" & tag
+                      Return True
+                    End Function)
+    dialog.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "the step editor to close")
+
+    Dim totals = _dal.SalesOrderLine_AssetServiceItem.Get(line.ReturnValue).Data.Rows(0)
+    Assert.Null(totals.Field(Of Integer?)(Silos.SalesOrderLine_AssetServiceItem.Fields.NEXTASSETSERVICEITEMID))
+    Assert.NotNull(_dal.AssetServiceItem_List.Get(Nothing, line.ReturnValue).Data.Rows(0).Field(Of String)(Silos.AssetServiceItem_List.Fields.PROCESSEDTEXT))
+  End Sub
+
+  ''' <summary>Add Stock Cage takes its consignment client and tick boxes; ticking Internal Use Only locks the asset type.</summary>
+  <Fact>
+  Public Sub AddStockCageTakesItsClientAndTickBoxes()
+    Dim dialog = OpenDialog(Of GALROREN.Main.Screens.StockLocation_StockCage.Editor.Fields)(GetType(GALROREN.Main.Screens.StockLocation_StockCage.Editor.Configuration),
+                   New GALROREN.Main.Screens.StockLocation_StockCage.Editor.SpawnParameters())
+    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.StockLocation_StockCage.Editor.Fields)
+    For Each box In New RalnoRo.WinForms.Controls.Base.BaseControl() {fields.ConsignmentClientIDComboBox, fields.IsInternalCheckBox, fields.IsStockCageForeignAssetCheckBox, fields.IsStockCageRepatriationCheckBox}
+      Assert.Equal(PermissionType.FullAccess, Ui.OnUI(dialog, Function() box.ControlPermissions.CurrentPermissionType))
+    Next
+    Assert.Equal(PermissionType.FullAccess, Ui.OnUI(dialog, Function() fields.AssetTypeIDComboBox.ControlPermissions.CurrentPermissionType))
+    Ui.OnUI(dialog, Function()
+                      fields.IsInternalCheckBox.IsChecked = True
+                      Return True
+                    End Function)
+    Assert.NotEqual(PermissionType.FullAccess, Ui.OnUI(dialog, Function() fields.AssetTypeIDComboBox.ControlPermissions.CurrentPermissionType))
+    dialog.BeginInvoke(New Action(Sub() fields.MainCancelButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "Add Stock Cage to close")
+  End Sub
+
+End Class
