@@ -58,7 +58,8 @@ BEGIN
         StockCageStockLocationName = $15, StockLayerStockLocationName = $16, FileRefID = $17,
         IsCheckInPhotoReq = coalesce($18, false), ServiceContractID = $19, AssetCheckInID = $20, DuplicateText = $22,
         CheckedInDate = coalesce(l.CheckedInDate, current_date), ProcessedByUID = coalesce(l.ProcessedByUID, dbo.fn_CurrentDBUserID()),
-        ConsignmentClientID = coalesce(v_clientid, l.ConsignmentClientID)
+        ConsignmentClientID = coalesce(v_clientid, l.ConsignmentClientID), CheckedInDateTime = coalesce(l.CheckedInDateTime, localtimestamp),
+        AssetMatchTypeID = coalesce(l.AssetMatchTypeID, CASE WHEN coalesce($7, 0) = 0 THEN 2 ELSE 1 END) -- a line made here: Additional Asset
     WHERE l.SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The consignment order line % does not exist', usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;

@@ -41,7 +41,10 @@ BEGIN
             instockstocklayerstocklocationname = l.stocklayerstocklocationname,
             stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer), stocklocationfullname = dbo.stocklocation_fullname(v_layer),
             locationid = coalesce((SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage), a.locationid),
-            assetstatusid = coalesce(a.assetstatusid, 9), salesorderlineid = l.salesorderlineid, hascheckinphoto = l.filerefid IS NOT NULL
+            assetstatusid = coalesce(a.assetstatusid, 9), salesorderlineid = l.salesorderlineid, hascheckinphoto = l.filerefid IS NOT NULL,
+            servicecontractid = l.servicecontractid, compositeownerclientid = coalesce(l.ownerclientid, l.suggestedownerclientid, a.compositeownerclientid),
+            servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = l.servicecontractid),
+            assetmatchtypename = (SELECT y.assetmatchtypename FROM dbo.assetmatchtype y WHERE y.assetmatchtypeid = l.assetmatchtypeid)
         WHERE a.assetid = l.assetid;
         UPDATE dbo.salesorderline x SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
             isinstock = v_layer IS NOT NULL, stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
