@@ -6230,48 +6230,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_list_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_MissingFileRefID
-CREATE TYPE dbo."usp_getsalesorderline_missingfilerefid_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "ownerclientid" integer, "ownerclientname" text, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text, "checkedindate" date, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "locationid" integer, "stocklayerstocklocationfullname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_missingfilerefid"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "stocklayerstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_missingfilerefid_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."badgeclientname",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."labelclientname",
-           t."manufacturerid",
-           t."manufacturername",
-           t."ownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."salesorderlineid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."trafficlightid",
-           t."weighbridgeticketname",
-           t."checkedindate",
-           t."stockcagestocklocationname",
-           t."stocklayerstocklocationname",
-           t."locationid",
-           t."stocklayerstocklocationfullname"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assetstatusid" = $3)
-      AND ($4 IS NULL OR t."assettypeid" = $4)
-      AND ($5 IS NULL OR t."consignmentclientid" = $5)
-      AND ($6 IS NULL OR t."manufacturerid" = $6)
-      AND ($7 IS NULL OR t."ownerclientid" = $7)
-      AND ($10 IS NULL OR upper(t."stockcagestocklocationname") = upper($10))
-      AND ($11 IS NULL OR upper(t."stocklayerstocklocationname") = upper($11))
-      AND ($12 IS NULL OR t."locationid" = $12)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_MoreWorkReq
 CREATE TYPE dbo."usp_getsalesorderline_moreworkreq_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindate" date, "compositeownerclientid" integer, "compositeownerclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "filterassetmatchtypeid" integer, "filterassetstatusid" integer, "instockhandlingunitstocklocationname" text, "instockstocklocationname" text, "instockstocklocationno" integer, "instockstocklocationstocklocationid" integer, "instockstocklocationstocklocationname" text, "locationid" integer, "locationname" text, "manufacturerid" integer, "manufacturername" text, "modelgroupname" text, "trafficlightid" integer, "salesorderlineid" integer, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer, "servicecontractname" text);

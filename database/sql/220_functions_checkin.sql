@@ -21,6 +21,7 @@ LANGUAGE plpgsql AS $$
 DECLARE
     v_assetid integer := $1;
     v_clientid integer;
+    v_isnew boolean := coalesce($7, 0) = 0;
 BEGIN
     IF $4 IS NULL OR btrim($4) = '' THEN
         RAISE EXCEPTION '*An asset serial number is required to check in';
@@ -59,7 +60,7 @@ BEGIN
         IsCheckInPhotoReq = coalesce($18, false), ServiceContractID = $19, AssetCheckInID = $20, DuplicateText = $22,
         CheckedInDate = coalesce(l.CheckedInDate, current_date), ProcessedByUID = coalesce(l.ProcessedByUID, dbo.fn_CurrentDBUserID()),
         ConsignmentClientID = coalesce(v_clientid, l.ConsignmentClientID), CheckedInDateTime = coalesce(l.CheckedInDateTime, localtimestamp),
-        AssetMatchTypeID = coalesce(l.AssetMatchTypeID, CASE WHEN coalesce($7, 0) = 0 THEN 2 ELSE 1 END) -- a line made here: Additional Asset
+        AssetMatchTypeID = coalesce(l.AssetMatchTypeID, CASE WHEN v_isnew THEN 2 ELSE 1 END) -- a line made here: Additional Asset
     WHERE l.SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The consignment order line % does not exist', usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;

@@ -50,6 +50,7 @@ BEGIN
             isinstock = v_layer IS NOT NULL, stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
             instockstocklocationname = dbo.stocklocation_fullname(v_layer), hascheckinphoto = x.filerefid IS NOT NULL,
             stocklocationfullname = dbo.stocklocation_fullname(v_layer), isallinstock = v_layer IS NOT NULL,
+            locationid = coalesce((SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage), x.locationid),
             assettypename = (SELECT y.assettypename FROM dbo.assettype y WHERE y.assettypeid = x.assettypeid),
             assetmodelname = (SELECT y.assetmodelname FROM dbo.assetmodel y WHERE y.assetmodelid = x.assetmodelid),
             servicetypeid = (SELECT y.servicetypeid FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
