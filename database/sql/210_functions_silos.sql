@@ -6112,67 +6112,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_invalidservicecontractlist_row" LANGUAG
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_IsCheckedInServiceContractReq
-CREATE TYPE dbo."usp_getsalesorderline_ischeckedinservicecontractreq_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientid" integer, "badgeclientname" text, "checkedindate" date, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "labelclientid" integer, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "manufactureyear" integer, "manufactureyearfrom" integer, "manufactureyearto" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "stocklayerstocklocationfullname" text, "returnreasonid" integer, "returnreasonname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_ischeckedinservicecontractreq"("checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "manufactureyearfrom" integer DEFAULT NULL, "manufactureyearto" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "returnreasonid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_ischeckedinservicecontractreq_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."badgeclientid",
-           t."badgeclientname",
-           t."checkedindate",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isselected",
-           t."labelclientid",
-           t."labelclientname",
-           t."locationid",
-           t."manufacturerid",
-           t."manufacturername",
-           t."manufactureyear",
-           t."manufactureyearfrom",
-           t."manufactureyearto",
-           t."salesorderlineid",
-           t."salesorderno",
-           t."stockcagestocklocationname",
-           t."trafficlightid",
-           t."stocklayerstocklocationfullname",
-           t."returnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
-    FROM dbo."salesorderline" t
-    WHERE ($3 IS NULL OR t."assetmodelid" = $3)
-      AND ($4 IS NULL OR upper(t."assetserialno") = upper($4))
-      AND ($5 IS NULL OR t."assettypeid" = $5)
-      AND ($6 IS NULL OR t."badgeclientid" = $6)
-      AND ($7 IS NULL OR t."consignmentclientid" = $7)
-      AND ($8 IS NULL OR t."labelclientid" = $8)
-      AND ($9 IS NULL OR t."manufacturerid" = $9)
-      AND ($10 IS NULL OR t."manufactureyearfrom" = $10)
-      AND ($11 IS NULL OR t."manufactureyearto" = $11)
-      AND ($12 IS NULL OR upper(t."stockcagestocklocationname") = upper($12))
-      AND ($13 IS NULL OR t."returnreasonid" = $13)
-    ORDER BY t."salesorderlineid"
-$$;
 
--- Silos/SalesOrderLine_IsCheckedInServiceContractReqSummary
-CREATE TYPE dbo."usp_getsalesorderline_ischeckedinservicecontractreqsummary_row" AS ("assetcount" integer, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_ischeckedinservicecontractreqsummary"("assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_ischeckedinservicecontractreqsummary_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT count(*)::int FROM dbo."asset" x WHERE x."salesorderlineid" = t."salesorderlineid"),
-           t."assettypeid",
-           t."assettypename",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-      AND ($2 IS NULL OR t."consignmentclientid" = $2)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_List
 CREATE TYPE dbo."usp_getsalesorderline_list_row" AS ("assetserialno" text, "salesorderid" integer, "assetmatchtypename" text, "assetstatusid" integer, "assetid" integer, "assetstatusname" text, "badgeclientname" text, "clientpalletref" text, "consignmentclientname" text, "dispatchorderid" integer, "dispatchordernotext" text, "hasdispatchorderid" integer, "labelclientname" text, "manufacturerserialno" text, "moduleserialno" text, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "filterassetmatchtypeid" integer, "transferfromoriginatorclientname" text, "transferfromsalesorderid" integer, "transferfromsalesorderno" text, "transfertosalesorderid" integer, "transfertosalesorderno" text, "hasassetid" integer, "hastransferfromsalesorderid" integer, "hastransfertosalesorderid" integer, "hasdropdown" boolean, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "originalservicecontractid" integer, "originalservicecontractname" text, "originalservicetypeid" integer, "servicecontractname" text, "hasservicecontractid" integer, "servicecontractid" integer, "hasoriginalservicecontractid" integer, "suggestedownerclientname" text, "stocklayerstocklocationfullname" text, "returnreasonname" text, "trackingcode" text, "salesorderlineinvoicestatusname" text);

@@ -66,6 +66,7 @@ BEGIN
         RAISE EXCEPTION '*The consignment order line % does not exist', usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;
     END IF;
     UPDATE dbo.Asset AS a SET SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID,
-        AssetStatusID = CASE WHEN a.AssetStatusID IS NULL OR a.AssetStatusID IN (1, 2, 3, 4, 5, 28) THEN 9 ELSE a.AssetStatusID END
+        AssetStatusID = CASE WHEN a.AssetStatusID IS NULL OR a.AssetStatusID IN (1, 2, 3, 4, 5, 28)
+            THEN CASE WHEN $19 IS NULL THEN 26 ELSE 9 END ELSE a.AssetStatusID END -- 26: Checked In Service Contract Req
     WHERE a.AssetID = v_assetid;
 END $$;
