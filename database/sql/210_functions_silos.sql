@@ -6095,22 +6095,6 @@ $$;
 
 -- Silos/SalesOrderLine_ForeignAssetPendingSummaryList
 
--- Silos/SalesOrderLine_InvalidServiceContractList
-CREATE TYPE dbo."usp_getsalesorderline_invalidservicecontractlist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "hasinvalidservicecontractsalesorder" boolean, "hasnoinvalidservicecontractsalesorder" boolean, "invalidservicecontractcount" integer, "invalidservicecontractpendingtransfercount" integer, "invalidservicecontractsalesorderid" integer, "invalidservicecontractsalesorderno" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_invalidservicecontractlist"("consignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_invalidservicecontractlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."hasinvalidservicecontractsalesorder",
-           t."hasnoinvalidservicecontractsalesorder",
-           t."invalidservicecontractcount",
-           t."invalidservicecontractpendingtransfercount",
-           t."invalidservicecontractsalesorderid",
-           t."invalidservicecontractsalesorderno"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 
 

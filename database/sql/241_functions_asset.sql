@@ -301,7 +301,7 @@ RETURNS void LANGUAGE sql AS $$
             WHERE c.clientid = x.consignmentclientid AND c.isactive AND (c.assettypeid IS NULL OR c.assettypeid = x.assettypeid)
             ORDER BY c.isdefault DESC, c.servicecontractid LIMIT 1),
         isservicecontractdiff = true
-    WHERE x.isinstock AND ($1 IS NULL OR x.consignmentclientid = $1)
+    WHERE x.isinstock AND x.servicecontractid IS NOT NULL AND ($1 IS NULL OR x.consignmentclientid = $1) -- none: Service Contract Req
       AND NOT EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.servicecontractid = x.servicecontractid
                       AND c.clientid = x.consignmentclientid AND c.isactive);
 $$;

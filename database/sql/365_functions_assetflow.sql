@@ -145,3 +145,21 @@ RETURNS SETOF dbo."usp_getsalesorderline_ischeckedinservicecontractreqsummary_ro
     GROUP BY t."assettypeid", t."consignmentclientid"
     ORDER BY 5, 3
 $$;
+
+-- Invalid Transfer Req (Silos/SalesOrderLine_InvalidServiceContractList): per client, its checked-in lines whose service
+-- contract is not one of its active ones (Re-validate Service marks them), those already on a transfer order, and its
+-- open invalid-contract transfer order.
+CREATE TYPE dbo."usp_getsalesorderline_invalidservicecontractlist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "hasinvalidservicecontractsalesorder" boolean, "hasnoinvalidservicecontractsalesorder" boolean, "invalidservicecontractcount" integer, "invalidservicecontractpendingtransfercount" integer, "invalidservicecontractsalesorderid" integer, "invalidservicecontractsalesorderno" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_invalidservicecontractlist"("consignmentclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_invalidservicecontractlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t.consignmentclientid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid),
+           o.salesorderid IS NOT NULL, o.salesorderid IS NULL, count(*)::int, count(t.pendingtransfersalesorderid)::int,
+           o.salesorderid, o.salesorderno::text
+    FROM dbo.salesorderline t
+    LEFT JOIN LATERAL (SELECT so.salesorderid, so.salesorderno FROM dbo.salesorder so WHERE so.consignmentclientid = t.consignmentclientid
+        AND so.salesordertypeid = 7 AND coalesce(so.isopentransfer, true) ORDER BY so.salesorderid DESC LIMIT 1) o ON true
+    WHERE coalesce(t.isservicecontractdiff, false) AND t.checkedindate IS NOT NULL AND t.dispatcheddate IS NULL AND t.destroyeddate IS NULL
+      AND ($1 IS NULL OR t.consignmentclientid = $1)
+    GROUP BY t.consignmentclientid, o.salesorderid, o.salesorderno
+    ORDER BY 2
+$$;
