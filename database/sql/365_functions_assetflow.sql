@@ -163,3 +163,61 @@ RETURNS SETOF dbo."usp_getsalesorderline_invalidservicecontractlist_row" LANGUAG
     GROUP BY t.consignmentclientid, o.salesorderid, o.salesorderno
     ORDER BY 2
 $$;
+
+-- Needs More Work (Silos/SalesOrderLine_MoreWorkReq): the checked-in lines still in the warehouse that more work
+-- is required on (More Work Req? Yes), by the filters given.
+CREATE TYPE dbo."usp_getsalesorderline_moreworkreq_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindate" date, "compositeownerclientid" integer, "compositeownerclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "filterassetmatchtypeid" integer, "filterassetstatusid" integer, "instockhandlingunitstocklocationname" text, "instockstocklocationname" text, "instockstocklocationno" integer, "instockstocklocationstocklocationid" integer, "instockstocklocationstocklocationname" text, "locationid" integer, "locationname" text, "manufacturerid" integer, "manufacturername" text, "modelgroupname" text, "trafficlightid" integer, "salesorderlineid" integer, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer, "servicecontractname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_moreworkreq"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "checkedindate" date DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "instockhandlingunitstocklocationname" text DEFAULT NULL, "instockstocklocationname" text DEFAULT NULL, "instockstocklocationno" integer DEFAULT NULL, "instockstocklocationstocklocationid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_moreworkreq_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetid",
+           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
+           t."assetmodelid",
+           t."assetmodelname",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           t."assettypeid",
+           t."assettypename",
+           t."checkedindate",
+           t."compositeownerclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
+           t."consignmentclientid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."filterassetmatchtypeid",
+           t."filterassetstatusid",
+           t."instockhandlingunitstocklocationname",
+           t."instockstocklocationname",
+           t."instockstocklocationno",
+           t."instockstocklocationstocklocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstocklocationstocklocationid"),
+           t."locationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."manufacturerid",
+           t."manufacturername",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."trafficlightid",
+           t."salesorderlineid",
+           t."returnreasonid",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
+           t."modelgroupid",
+           t."workflowtypeid",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."servicecontractid",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
+    FROM dbo."salesorderline" t
+    WHERE t."checkedindate" IS NOT NULL AND t."dispatcheddate" IS NULL AND t."destroyeddate" IS NULL
+      AND t."moreworkreqynanswerid" = (SELECT y."ynanswerid" FROM dbo."ynanswer" y WHERE y."ynanswername" = 'Yes')
+      AND ($1 IS NULL OR t."assetmodelid" = $1)
+      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
+      AND ($3 IS NULL OR t."assettypeid" = $3)
+      AND ($5 IS NULL OR t."compositeownerclientid" = $5)
+      AND ($6 IS NULL OR t."consignmentclientid" = $6)
+      AND ($7 IS NULL OR t."filterassetmatchtypeid" = $7)
+      AND ($8 IS NULL OR t."filterassetstatusid" = $8)
+      AND ($13 IS NULL OR t."locationid" = $13)
+      AND ($14 IS NULL OR t."manufacturerid" = $14)
+      AND ($15 IS NULL OR t."returnreasonid" = $15)
+      AND ($16 IS NULL OR t."modelgroupid" = $16)
+      AND ($17 IS NULL OR t."workflowtypeid" = $17)
+      AND ($18 IS NULL OR t."servicecontractid" = $18)
+    ORDER BY t."salesorderlineid"
+$$;
