@@ -97,7 +97,7 @@ Public Class InvoicingTests
     Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:="ACT-" & order.SalesOrderID, AssetTypeID:=1).Success)
 
     Dim wip = dal.AssetStatus_CurrentList.Get(ConsignmentClientID:=order.ClientID).Data.AsEnumerable()
-    Assert.Equal(1, wip.Where(Function(r) r.Field(Of Integer)("AssetStatusID") = 9).Sum(Function(r) r.Field(Of Integer)("TotalCount")))
+    Assert.Equal(1, wip.Where(Function(r) {9, 26}.Contains(r.Field(Of Integer)("AssetStatusID"))).Sum(Function(r) r.Field(Of Integer)("TotalCount"))) ' Checked In; no contract given: Service Contract Req
     Dim activity = dal.SalesOrderLine_OperativeSummarySubTotalList.Get(ConsignmentClientID:=order.ClientID).Data.Rows(0)
     Assert.Equal(1, activity.Field(Of Integer?)("AssetCheckedInCount"))
     Assert.Equal("Activity client", activity.Field(Of String)("ConsignmentClientName"))
