@@ -4624,33 +4624,6 @@ $$;
 -- Movement
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/Movement_AssetList
-CREATE TYPE dbo."usp_getmovement_assetlist_row" AS ("addedtext" text, "assetid" integer, "consignmentclientname" text, "fromstocklocationfullname" text, "movementid" integer, "movementtypename" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "salesorderlineid" integer, "hasstocktakeid" integer, "stocktakeid" integer, "stocktakeref" text, "chargeabledispatchorderid" integer, "chargeabledispatchorderno" text, "dispatchorderid" integer, "dispatchorderno" integer, "haschargeabledispatchorderid" integer, "hasdispatchorderid" integer, "hasdropdown" boolean);
-CREATE FUNCTION dbo."usp_getmovement_assetlist"("assetid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getmovement_assetlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedtext",
-           t."assetid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."fromstocklocationfullname",
-           t."movementid",
-           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
-           t."salesorderno",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."tostocklocationfullname",
-           t."salesorderlineid",
-           t."hasstocktakeid",
-           t."stocktakeid",
-           t."stocktakeref",
-           t."chargeabledispatchorderid",
-           t."chargeabledispatchorderno",
-           t."dispatchorderid",
-           t."dispatchorderno",
-           t."haschargeabledispatchorderid",
-           t."hasdispatchorderid",
-           t."hasdropdown"
-    FROM dbo."movement" t
-    ORDER BY t."movementid"
-$$;
 
 -- Silos/Movement_CheckInMovedFromConveyorList
 CREATE TYPE dbo."usp_getmovement_checkinmovedfromconveyorlist_row" AS ("addedbyuserintials" text, "addeddatetime" timestamp, "assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "consignmentclientname" text, "iscurrentuser" boolean, "isrecent" boolean, "modelgroupname" text, "movementid" integer, "salesorderid" integer, "servicecontractname" text, "tostocklocationfullname" text, "stockcagestocklocationid" integer, "fromstocklocationname" text);

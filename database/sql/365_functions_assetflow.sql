@@ -221,3 +221,33 @@ RETURNS SETOF dbo."usp_getsalesorderline_moreworkreq_row" LANGUAGE sql STABLE AS
       AND ($18 IS NULL OR t."servicecontractid" = $18)
     ORDER BY t."salesorderlineid"
 $$;
+
+-- Asset Details' Asset Movements tab (Silos/Movement_AssetList): the movements of the asset given, of its order line
+-- when one is picked.
+CREATE TYPE dbo."usp_getmovement_assetlist_row" AS ("addedtext" text, "assetid" integer, "consignmentclientname" text, "fromstocklocationfullname" text, "movementid" integer, "movementtypename" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "salesorderlineid" integer, "hasstocktakeid" integer, "stocktakeid" integer, "stocktakeref" text, "chargeabledispatchorderid" integer, "chargeabledispatchorderno" text, "dispatchorderid" integer, "dispatchorderno" integer, "haschargeabledispatchorderid" integer, "hasdispatchorderid" integer, "hasdropdown" boolean);
+CREATE FUNCTION dbo."usp_getmovement_assetlist"("assetid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_assetlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addedtext",
+           t."assetid",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."fromstocklocationfullname",
+           t."movementid",
+           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."tostocklocationfullname",
+           t."salesorderlineid",
+           t."hasstocktakeid",
+           t."stocktakeid",
+           t."stocktakeref",
+           t."chargeabledispatchorderid",
+           t."chargeabledispatchorderno",
+           t."dispatchorderid",
+           t."dispatchorderno",
+           t."haschargeabledispatchorderid",
+           t."hasdispatchorderid",
+           t."hasdropdown"
+    FROM dbo."movement" t
+    WHERE ($1 IS NULL OR t."assetid" = $1) AND ($2 IS NULL OR t."salesorderlineid" = $2)
+    ORDER BY t."movementid"
+$$;
