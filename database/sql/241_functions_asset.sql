@@ -192,7 +192,8 @@ BEGIN
       AND NOT EXISTS (SELECT 1 FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid AND s.serviceitemid = i.serviceitemid)
     ORDER BY x.salesorderlineid, i.sortorder, i.serviceitemid;
     UPDATE dbo.assetserviceitem s SET islast = s.assetserviceitemid = (SELECT max(t.assetserviceitemid) FROM dbo.assetserviceitem t
-        WHERE t.salesorderlineid = s.salesorderlineid)
+        WHERE t.salesorderlineid = s.salesorderlineid),
+        canhaveassetservicefile = s.processeddatetime IS NOT NULL -- a processed step takes its images
     WHERE ($2 IS NULL OR s.salesorderlineid = $2);
     UPDATE dbo.salesorderline x SET
         nextassetserviceitemid = (SELECT min(s.assetserviceitemid) FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid
@@ -359,6 +360,9 @@ CREATE FUNCTION dbo.usp_SaveAssetServiceFile(INOUT assetservicefileid integer DE
         filerefid integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 BEGIN
+    IF $3 IS NULL THEN
+        RAISE EXCEPTION '*The file was not saved, please try again';
+    END IF;
     IF coalesce($1, 0) = 0 THEN
         INSERT INTO dbo.assetservicefile AS t (assetserviceitemid) VALUES ($2) RETURNING t.assetservicefileid INTO usp_SaveAssetServiceFile.assetservicefileid;
     END IF;
