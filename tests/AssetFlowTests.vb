@@ -9,8 +9,10 @@ Imports Xunit
 Public Class AssetFlowTests
 
   Private ReadOnly _dal As AppDBService
+  Private ReadOnly _db As DatabaseFixture
 
   Public Sub New(db As DatabaseFixture)
+    _db = db
     _dal = db.NewDataLayer()
     Assert.True(_dal.OpenConn($"127.0.0.1,{db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), _dal.DBConnection.ConnectionError)
   End Sub
@@ -98,6 +100,21 @@ Public Class AssetFlowTests
     Assert.True(_dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, placed.LineID, Nothing).Success)
     Dim processed = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID).Data.Rows(0)
     Assert.Equal("Pass", processed.Field(Of String)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMSTATUSNAME))
+  End Sub
+
+  ''' <summary>An asset checked in without a service contract is counted on Service Contract Req until it is given one.</summary>
+  <Fact>
+  Public Sub AssetWithoutAContractIsOnServiceContractReqUntilGivenOne()
+    Dim order = NewOrder(_db, "AF contract req")
+    Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:="AF-SCR-" & order.SalesOrderID, AssetTypeID:=1)
+    Assert.True(line.Success, line.ExtendedErrorMessage)
+    Dim waiting = _dal.SalesOrderLine_IsCheckedInServiceContractReqSummary.Get(ConsignmentClientID:=order.ClientID).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal(1, waiting.Field(Of Integer)(Silos.SalesOrderLine_IsCheckedInServiceContractReqSummary.Fields.ASSETCOUNT))
+
+    Dim contract = _dal.ServiceContract.Save(1, order.ClientID, True, Nothing, Nothing, "AF req contract", 1, False, Nothing, True)
+    Assert.True(_dal.SalesOrderLine_ServiceContractID.Execute(ServiceContractID:=contract.ReturnValue, SalesOrderLineID:=line.ReturnValue).Success)
+    _dal.ExpireAllCache()
+    Assert.Equal(0, _dal.SalesOrderLine_IsCheckedInServiceContractReqSummary.Get(ConsignmentClientID:=order.ClientID).Data.Rows.Count)
   End Sub
 
   <Fact>
