@@ -251,3 +251,65 @@ RETURNS SETOF dbo."usp_getmovement_assetlist_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."assetid" = $1) AND ($2 IS NULL OR t."salesorderlineid" = $2)
     ORDER BY t."movementid"
 $$;
+
+-- Asset Details (Silos/Asset_Editor): the asset with the handling unit and warehouse place its cage stands in, by
+-- their stock location names.
+CREATE TYPE dbo."usp_getasset_editor_row" AS ("assetfullname" text, "assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assetstoragecount" integer, "badgeclientid" integer, "compositedeliverydate" date, "consignmentclientname" text, "labelclientid" integer, "locationname" text, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "salesorderlinecount" integer, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "stockcagestocklocationid" integer, "assetmatchtypetrafficlightid" integer, "movementcount" integer, "isdestructionapproved" boolean, "servicecontractid" integer, "handlingunitstocklocationid" integer, "handlingunitstocklocationname" text, "isinhandlingunit" boolean, "stocklocationstocklocationname" text, "isdestroyed" boolean, "isdestructionlocked" boolean, "ownerclientname" text, "assettypename" text, "assettypeid" integer, "hasmoduleserialno" boolean, "dispatchpalletstocklocationid" integer, "conveyorstocklocationname" text, "dispatchlayerstocklocationfullname" text, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text, "isallinstock" boolean, "trafficlightid" integer, "hasdispatchedsalesorderline" boolean, "modelgroupname" text, "suggestedownerclientname" text, "workflowtypename" text, "workflowtypetrafficlightid" integer, "isconveyor" boolean, "isnotconveyor" boolean);
+CREATE FUNCTION dbo."usp_getasset_editor"("assetid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getasset_editor_row" LANGUAGE sql STABLE AS $$
+    SELECT t."assetfullname",
+           t."assetid",
+           t."assetmatchtypename",
+           t."assetmodelid",
+           t."assetserialno",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
+           (SELECT count(*)::int FROM dbo."assetstorage" x WHERE x."assetid" = t."assetid"),
+           t."badgeclientid",
+           t."compositedeliverydate",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
+           t."labelclientid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
+           t."manufacturerid",
+           t."manufacturerserialno",
+           t."manufactureyear",
+           t."moduleserialno",
+           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."assetid" = t."assetid"),
+           t."salesorderlineid",
+           t."salesorderno",
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           t."stockcagestocklocationid",
+           t."assetmatchtypetrafficlightid",
+           (SELECT count(*)::int FROM dbo."movement" x WHERE x."assetid" = t."assetid"),
+           t."isdestructionapproved",
+           t."servicecontractid",
+           t."handlingunitstocklocationid",
+           (SELECT h."stocklocationname" FROM dbo."stocklocation" k JOIN dbo."stocklocation" h ON h."stocklocationid" = k."parentstocklocationid"
+            WHERE k."stocklocationid" = t."stockcagestocklocationid" AND h."stocklocationtypeid" = 7),
+           t."isinhandlingunit",
+           (SELECT w."stocklocationname" FROM dbo."stocklocation" k JOIN dbo."stocklocation" h ON h."stocklocationid" = k."parentstocklocationid"
+            JOIN dbo."stocklocation" w ON w."stocklocationid" = CASE WHEN h."stocklocationtypeid" = 1 THEN h."stocklocationid" ELSE h."parentstocklocationid" END
+            WHERE k."stocklocationid" = t."stockcagestocklocationid" AND w."stocklocationtypeid" = 1),
+           t."isdestroyed",
+           t."isdestructionlocked",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
+           t."assettypeid",
+           t."hasmoduleserialno",
+           t."dispatchpalletstocklocationid",
+           t."conveyorstocklocationname",
+           t."dispatchlayerstocklocationfullname",
+           t."stocklayerstocklocationfullname",
+           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
+           t."isallinstock",
+           t."trafficlightid",
+           t."hasdispatchedsalesorderline",
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
+           t."suggestedownerclientname",
+           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
+           t."workflowtypetrafficlightid",
+           t."isconveyor",
+           t."isnotconveyor"
+    FROM dbo."asset" t
+    WHERE ($1 IS NULL OR t."assetid" = $1)
+    ORDER BY t."assetid"
+$$;
