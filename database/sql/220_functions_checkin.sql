@@ -21,6 +21,7 @@ LANGUAGE plpgsql AS $$
 DECLARE
     v_assetid integer := $1;
     v_clientid integer;
+    v_isnew boolean := coalesce($7, 0) = 0;
 BEGIN
     IF $4 IS NULL OR btrim($4) = '' THEN
         RAISE EXCEPTION '*An asset serial number is required to check in';
@@ -58,12 +59,14 @@ BEGIN
         StockCageStockLocationName = $15, StockLayerStockLocationName = $16, FileRefID = $17,
         IsCheckInPhotoReq = coalesce($18, false), ServiceContractID = $19, AssetCheckInID = $20, DuplicateText = $22,
         CheckedInDate = coalesce(l.CheckedInDate, current_date), ProcessedByUID = coalesce(l.ProcessedByUID, dbo.fn_CurrentDBUserID()),
-        ConsignmentClientID = coalesce(v_clientid, l.ConsignmentClientID)
+        ConsignmentClientID = coalesce(v_clientid, l.ConsignmentClientID), CheckedInDateTime = coalesce(l.CheckedInDateTime, localtimestamp),
+        AssetMatchTypeID = coalesce(l.AssetMatchTypeID, CASE WHEN v_isnew THEN 2 ELSE 1 END) -- a line made here: Additional Asset
     WHERE l.SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The consignment order line % does not exist', usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;
     END IF;
     UPDATE dbo.Asset AS a SET SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID,
-        AssetStatusID = CASE WHEN a.AssetStatusID IS NULL OR a.AssetStatusID IN (1, 2, 3, 4, 5, 28) THEN 9 ELSE a.AssetStatusID END
+        AssetStatusID = CASE WHEN a.AssetStatusID IS NULL OR a.AssetStatusID IN (1, 2, 3, 4, 5, 28)
+            THEN CASE WHEN $19 IS NULL THEN 26 ELSE 9 END ELSE a.AssetStatusID END -- 26: Checked In Service Contract Req
     WHERE a.AssetID = v_assetid;
 END $$;

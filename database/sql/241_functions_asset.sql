@@ -41,13 +41,24 @@ BEGIN
             instockstocklayerstocklocationname = l.stocklayerstocklocationname,
             stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer), stocklocationfullname = dbo.stocklocation_fullname(v_layer),
             locationid = coalesce((SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage), a.locationid),
-            assetstatusid = coalesce(a.assetstatusid, 9), salesorderlineid = l.salesorderlineid, hascheckinphoto = l.filerefid IS NOT NULL
+            assetstatusid = coalesce(a.assetstatusid, 9), salesorderlineid = l.salesorderlineid, hascheckinphoto = l.filerefid IS NOT NULL,
+            servicecontractid = l.servicecontractid, compositeownerclientid = coalesce(l.ownerclientid, l.suggestedownerclientid, a.compositeownerclientid),
+            servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = l.servicecontractid),
+            assetmatchtypename = (SELECT y.assetmatchtypename FROM dbo.assetmatchtype y WHERE y.assetmatchtypeid = l.assetmatchtypeid)
         WHERE a.assetid = l.assetid;
         UPDATE dbo.salesorderline x SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
             isinstock = v_layer IS NOT NULL, stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
             instockstocklocationname = dbo.stocklocation_fullname(v_layer), hascheckinphoto = x.filerefid IS NOT NULL,
+            stocklocationfullname = dbo.stocklocation_fullname(v_layer), isallinstock = v_layer IS NOT NULL,
+            locationid = coalesce((SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage), x.locationid),
+            assettypename = (SELECT y.assettypename FROM dbo.assettype y WHERE y.assettypeid = x.assettypeid),
+            assetmodelname = (SELECT y.assetmodelname FROM dbo.assetmodel y WHERE y.assetmodelid = x.assetmodelid),
+            servicetypeid = (SELECT y.servicetypeid FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
+            servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
+            compositeownerclientid = coalesce(x.ownerclientid, x.suggestedownerclientid, x.compositeownerclientid),
             assetstatusid = (SELECT a.assetstatusid FROM dbo.asset a WHERE a.assetid = x.assetid)
         WHERE x.salesorderlineid = l.salesorderlineid;
+        PERFORM dbo.usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals(salesorderlineid => l.salesorderlineid); -- its processing steps
         IF v_cage IS NOT NULL THEN PERFORM dbo.stocklocation_calctotals(v_cage); END IF;
         IF v_oldcage IS DISTINCT FROM v_cage AND v_oldcage IS NOT NULL THEN PERFORM dbo.stocklocation_calctotals(v_oldcage); END IF;
     END LOOP;
@@ -171,17 +182,19 @@ END $$;
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals(isovernight boolean DEFAULT NULL, salesorderlineid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
+    -- one line, or every checked-in line (the overnight job sends none)
     INSERT INTO dbo.assetserviceitem (salesorderlineid, serviceitemid, serviceitemtypeid, servicecontractid, assetserialno, assetmodelid,
             assettypeid, consignmentclientid, serviceitemfullname, isinstock)
     SELECT x.salesorderlineid, i.serviceitemid, i.serviceitemtypeid, i.servicecontractid, x.assetserialno, x.assetmodelid, x.assettypeid,
            x.consignmentclientid, i.serviceitemname, coalesce(x.isinstock, false)
     FROM dbo.salesorderline x JOIN dbo.serviceitem i ON i.servicecontractid = x.servicecontractid AND coalesce(i.isactive, true)
-    WHERE x.salesorderlineid = $2 AND x.checkedindate IS NOT NULL
+    WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL
       AND NOT EXISTS (SELECT 1 FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid AND s.serviceitemid = i.serviceitemid)
-    ORDER BY i.sortorder, i.serviceitemid;
+    ORDER BY x.salesorderlineid, i.sortorder, i.serviceitemid;
     UPDATE dbo.assetserviceitem s SET islast = s.assetserviceitemid = (SELECT max(t.assetserviceitemid) FROM dbo.assetserviceitem t
-        WHERE t.salesorderlineid = $2)
-    WHERE s.salesorderlineid = $2;
+        WHERE t.salesorderlineid = s.salesorderlineid),
+        canhaveassetservicefile = s.processeddatetime IS NOT NULL -- a processed step takes its images
+    WHERE ($2 IS NULL OR s.salesorderlineid = $2);
     UPDATE dbo.salesorderline x SET
         nextassetserviceitemid = (SELECT min(s.assetserviceitemid) FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid
             AND s.processeddatetime IS NULL),
@@ -191,10 +204,10 @@ BEGIN
         processingcompletecount = (SELECT count(*)::int FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid
             AND s.processeddatetime IS NOT NULL),
         canbeprocessed = x.checkedindate IS NOT NULL
-    WHERE x.salesorderlineid = $2;
+    WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL;
     UPDATE dbo.asset a SET assetstatusid = CASE WHEN x.hasprocessingcomplete THEN 15 ELSE a.assetstatusid END,
         lastprocesseddatetime = x.processeddatetime, lastprocesseddate = x.processeddatetime::date
-    FROM dbo.salesorderline x WHERE x.salesorderlineid = $2 AND a.assetid = x.assetid;
+    FROM dbo.salesorderline x WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL AND a.assetid = x.assetid;
 END $$;
 
 CREATE FUNCTION dbo.usp_SaveAssetServiceItem(INOUT assetserviceitemid integer DEFAULT NULL, notes text DEFAULT NULL,
@@ -206,7 +219,11 @@ BEGIN
     UPDATE dbo.assetserviceitem s SET serviceitemnotes = $2, serviceitemshortnotes = left($2, 50), repairsuccessynanswerid = $3,
         softwarecode = $4, posttestresulttext = $5, pretestresulttext = $6, compositefailurecode = $7,
         processeddatetime = localtimestamp, processedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
-        assetserviceitemstatusname = CASE WHEN nullif($7, '') IS NOT NULL THEN 'Critical Fail' WHEN $3 IS NOT NULL THEN 'Pass After Repair' ELSE 'Pass' END
+        assetserviceitemstatusname = CASE WHEN f.iscritical THEN 'Critical Fail' WHEN $3 IS NOT NULL THEN 'Pass After Repair'
+            WHEN f.failurecategoryid IS NULL OR f.ispass THEN 'Pass' ELSE 'Non Critical Fail' END
+    FROM (SELECT 1) one LEFT JOIN LATERAL (SELECT c.* FROM dbo.usp_GetFailureCategory_ByServiceItem(nullif($7, ''),
+        (SELECT t.serviceitemid FROM dbo.assetserviceitem t WHERE t.assetserviceitemid = $1)) b
+        JOIN dbo.failurecategory c ON upper(b.compositefailurecode) IN (upper(c.compositefailurecode), upper(c.failurecode)) LIMIT 1) f ON nullif($7, '') IS NOT NULL
     WHERE s.assetserviceitemid = $1;
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The processing step % does not exist', $1;
@@ -285,7 +302,7 @@ RETURNS void LANGUAGE sql AS $$
             WHERE c.clientid = x.consignmentclientid AND c.isactive AND (c.assettypeid IS NULL OR c.assettypeid = x.assettypeid)
             ORDER BY c.isdefault DESC, c.servicecontractid LIMIT 1),
         isservicecontractdiff = true
-    WHERE x.isinstock AND ($1 IS NULL OR x.consignmentclientid = $1)
+    WHERE x.isinstock AND x.servicecontractid IS NOT NULL AND ($1 IS NULL OR x.consignmentclientid = $1) -- none: Service Contract Req
       AND NOT EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.servicecontractid = x.servicecontractid
                       AND c.clientid = x.consignmentclientid AND c.isactive);
 $$;
@@ -343,6 +360,9 @@ CREATE FUNCTION dbo.usp_SaveAssetServiceFile(INOUT assetservicefileid integer DE
         filerefid integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 BEGIN
+    IF $3 IS NULL THEN
+        RAISE EXCEPTION '*The file was not saved, please try again';
+    END IF;
     IF coalesce($1, 0) = 0 THEN
         INSERT INTO dbo.assetservicefile AS t (assetserviceitemid) VALUES ($2) RETURNING t.assetservicefileid INTO usp_SaveAssetServiceFile.assetservicefileid;
     END IF;
