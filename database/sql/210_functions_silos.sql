@@ -56,18 +56,6 @@ BEGIN
     DELETE FROM dbo."address" t WHERE t."addressid" = $1;
 END $$;
 
--- Silos/Address_ByDispatchOrderID
-CREATE TYPE dbo."usp_getaddress_bydispatchorderid_row" AS ("addressid" integer, "clientid" integer, "dispatchorderid" integer, "shortaddresstext" text);
-CREATE FUNCTION dbo."usp_getaddress_bydispatchorderid"("clientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getaddress_bydispatchorderid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addressid",
-           t."clientid",
-           t."dispatchorderid",
-           t."shortaddresstext"
-    FROM dbo."address" t
-    ORDER BY t."addressid"
-$$;
-
 -- Silos/Address_BySalesOrderID
 CREATE TYPE dbo."usp_getaddress_bysalesorderid_row" AS ("addressid" integer, "clientid" integer, "salesorderid" integer, "shortaddresstext" text);
 CREATE FUNCTION dbo."usp_getaddress_bysalesorderid"("clientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)

@@ -27,6 +27,9 @@ BEGIN
         dispatchorderfullname = 'DO' || lpad(coalesce(o.dispatchorderno, o.dispatchorderid)::text, 6, '0')
             || coalesce(' ' || (SELECT c.clientname FROM dbo.client c WHERE c.clientid = o.dispatchtoclientid), ''),
         orderdatetime = coalesce(o.orderdatetime, localtimestamp),
+        dispatchtofulladdress = (SELECT dbo.Address_ShortText(a) FROM dbo.address a WHERE a.addressid = o.dispatchtoaddressid),
+        priorityname = (SELECT p.priorityname FROM dbo.dispatchorderpriority p WHERE p.dispatchorderpriorityid = o.dispatchorderpriorityid),
+        isnotspecifiedserialno = NOT o.isspecifiedserialno,
         totalassetcount = l.total, dispatchapprovedassetcount = l.approved, dispatchedassetcount = l.dispatched,
         pickedpercent = CASE WHEN l.total = 0 THEN 0 ELSE round(100.0 * l.picked / l.total, 2) END,
         pickedmovementcount = l.picked,

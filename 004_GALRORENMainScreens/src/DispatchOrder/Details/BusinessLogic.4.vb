@@ -105,9 +105,9 @@ Namespace DispatchOrder.Details
                 .DispatchToAddressIDComboBox.SelectedValue = Nothing
 
                 If .DispatchToClientIDComboBox.SelectedValue.HasValue Then
-                    ' The address list depends on a chosen client: readable once one is set, and
-                    ' set to None below when the client is cleared.
-                    .DispatchToAddressIDComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Read
+                    ' The address list depends on a chosen client: open once one is set, as the
+                    ' order's load and DispatchOrderID_TextChanged leave it.
+                    .DispatchToAddressIDComboBox.ControlPermissions.DependencyPermissionType = PermissionType.FullAccess
                     ' Addresses are loaded for the new client and this dispatch order and cached
                     ' in SCREENDATA. A failed load throws, which aborts and closes the screen.
                     SCREENDATA.DispatchToAddressIDComboBox_CACHEITEM = GALROREN.Common.Helpers.APSV.DataLayer.Address_ByDispatchOrderID.Get(.DispatchToClientIDComboBox.SelectedValue, .DispatchOrderID)
