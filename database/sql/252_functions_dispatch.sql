@@ -4,7 +4,7 @@
 -- cage puts the order's assets in it on a dispatch pallet (dispatch approved status 2 On Pallet); adding the
 -- order to a dispatch load and dispatching the load dispatches the picked assets (status Dispatched 7,
 -- dispatch approved status 4) and completes the orders. DispatchOrder_CalcTotals counts an order's totals from
--- its lines and import rows. 210_functions_silos.sql leaves these procedures to this file.
+-- its lines and the rows of its two imports. 210_functions_silos.sql leaves these procedures to this file.
 
 -- The pick priorities the code names (Enums.DispatchOrderPriority); 205 passes their table by (its name column
 -- is PriorityName).
@@ -39,6 +39,11 @@ BEGIN
         dispatchorderimport_validcount = i.valid, dispatchorderimport_invalidcount = i.invalid,
         hasvalidimport = i.valid > 0, hasinvalidimport = i.invalid > 0, hasdispatchorderimport = i.valid + i.invalid > 0,
         hasnodispatchorderimport = i.valid + i.invalid = 0,
+        undodispatchapprovalimport_validcount = u.valid, undodispatchapprovalimport_invalidcount = u.invalid,
+        hasundodispatchapprovalimport_validimport = u.valid > 0, hasundodispatchapprovalimport_invalidimport = u.invalid > 0,
+        hasundodispatchapprovalimport = u.valid + u.invalid > 0, hasnoundodispatchapprovalimport = u.valid + u.invalid = 0,
+        subtitletext = 'DO' || lpad(coalesce(o.dispatchorderno, o.dispatchorderid)::text, 6, '0')
+            || coalesce(' ' || (SELECT c.clientname FROM dbo.client c WHERE c.clientid = o.dispatchtoclientid), ''),
         isnotavailabletoprocess = NOT o.isavailabletoprocess, isnotcomplete = NOT o.iscomplete,
         dispatchorderstatusname = (SELECT s.dispatchorderstatusname FROM dbo.dispatchorderstatus s WHERE s.dispatchorderstatusid =
             CASE WHEN o.iscancelled THEN 3 WHEN o.iscomplete THEN 2 WHEN l.total > 0 AND l.picked = l.total THEN 5
@@ -54,7 +59,9 @@ BEGIN
                  count(DISTINCT x.dispatchpalletstocklocationname)::int AS pallets
           FROM dbo.salesorderline x WHERE x.dispatchorderid = $1) l,
          (SELECT count(*) FILTER (WHERE d."IsValid")::int AS valid, count(*) FILTER (WHERE NOT d."IsValid")::int AS invalid
-          FROM dbo.dispatchorderimport d WHERE d."DispatchOrderID" = $1) i
+          FROM dbo.dispatchorderimport d WHERE d."DispatchOrderID" = $1) i,
+         (SELECT count(*) FILTER (WHERE d."IsValid")::int AS valid, count(*) FILTER (WHERE NOT d."IsValid")::int AS invalid
+          FROM dbo.undodispatchapprovalimport d WHERE d."DispatchOrderID" = $1) u
     WHERE o.dispatchorderid = $1;
     UPDATE dbo.dispatchload dl SET dispatchpalletcount = (SELECT count(DISTINCT x.dispatchpalletstocklocationname)::int
             FROM dbo.salesorderline x JOIN dbo.dispatchloadorder lo ON lo.dispatchorderid = x.dispatchorderid

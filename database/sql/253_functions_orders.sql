@@ -160,11 +160,13 @@ END $$;
 CREATE FUNCTION dbo.usp_ProcessUndoDispatchApprovalImport_Delete(DispatchOrderID integer DEFAULT NULL)
 RETURNS void LANGUAGE sql AS $$
     DELETE FROM dbo.undodispatchapprovalimport i WHERE i."DispatchOrderID" = $1;
+    SELECT dbo.usp_ProcessDispatchOrder_CalcTotals($1);
 $$;
 
 CREATE FUNCTION dbo.usp_ProcessUndoDispatchApprovalImport_DeleteInvalid(DispatchOrderID integer DEFAULT NULL)
 RETURNS void LANGUAGE sql AS $$
     DELETE FROM dbo.undodispatchapprovalimport i WHERE i."DispatchOrderID" = $1 AND NOT coalesce(i."IsValid", false);
+    SELECT dbo.usp_ProcessDispatchOrder_CalcTotals($1);
 $$;
 
 CREATE FUNCTION dbo.usp_ProcessUndoDispatchApprovalImport_Validate(DispatchOrderID integer DEFAULT NULL)
@@ -183,6 +185,7 @@ BEGIN
         END
     WHERE i."DispatchOrderID" = $1;
     UPDATE dbo.undodispatchapprovalimport i SET "IsValid" = i."ErrorMessage" IS NULL WHERE i."DispatchOrderID" = $1;
+    PERFORM dbo.usp_ProcessDispatchOrder_CalcTotals($1);
 END $$;
 
 CREATE TYPE dbo."usp_getundodispatchapproval_invalidimport_row" AS ("assetserialno" text, "dispatchorderid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text, "undodispatchapprovalimportid" integer);

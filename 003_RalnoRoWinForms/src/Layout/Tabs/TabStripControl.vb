@@ -99,8 +99,9 @@ Namespace Layout.Tabs
             If t.Window IsNot Nothing Then t.Window.Text = caption
         End Sub
 
-        ''' <summary>Selects the default tab, or the first tab shown when it is hidden.</summary>
-        Public Sub SelectDefaultTab(Optional isRaiseTabChanged As Boolean = False)
+        ''' <summary>Selects the default tab, or the first tab shown when it is hidden; unless told not to, its
+        ''' TabChanged loads the tab now shown (selecting the tab already shown raises nothing).</summary>
+        Public Sub SelectDefaultTab(Optional isRaiseTabChanged As Boolean = True)
             Dim t = FindTab(_defaultTabName)
             If t Is Nothing OrElse Not t.IsVisible OrElse t.Window Is Nothing Then t = _tabs.FirstOrDefault(Function(x) x.IsVisible AndAlso x.Window IsNot Nothing)
             If t Is Nothing Then Exit Sub
@@ -122,7 +123,8 @@ Namespace Layout.Tabs
             Finally
                 _isSelecting = False
             End Try
-            If isRaiseTabChanged AndAlso Not Settings.WFSV.IsSuppressEvents Then RaiseEvent TabChanged(Me, EventArgs.Empty)
+            ' A hidden tab can't be shown: nothing changed, so nothing is raised (a screen re-selecting it would loop).
+            If isRaiseTabChanged AndAlso TabDock.ActiveWindow Is t.Window AndAlso Not Settings.WFSV.IsSuppressEvents Then RaiseEvent TabChanged(Me, EventArgs.Empty)
         End Sub
 
         Private Sub SelectByOffset(offset As Integer)
