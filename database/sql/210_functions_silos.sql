@@ -176,37 +176,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_DestroyAll', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
 END $$;
 
--- Silos/Asset_DispatchOrderProcessing
-CREATE TYPE dbo."usp_getasset_dispatchorderprocessing_row" AS ("assetid" integer, "assetmodelname" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "criticalfailurecategoryname" text, "dispatchorderid" integer, "dispatchordernotext" text, "hascheckinphoto" boolean, "isassetdispatchorderavailabletoprocess" boolean, "modelgroupname" text, "ownerclientname" text, "salesorderlineid" integer, "servicecontractfullname" text, "stockcagestocklocationid" integer, "trafficlightid" integer, "workflowtypename" text, "parentstocklocationfullname" text, "workflowtypetrafficlightid" integer, "isdispatchlayer" boolean, "stocklocationfullname" text, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getasset_dispatchorderprocessing"("assetid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getasset_dispatchorderprocessing_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."dispatchorderid",
-           t."dispatchordernotext",
-           t."hascheckinphoto",
-           t."isassetdispatchorderavailabletoprocess",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."salesorderlineid",
-           t."servicecontractfullname",
-           t."stockcagestocklocationid",
-           t."trafficlightid",
-           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
-           t."parentstocklocationfullname",
-           t."workflowtypetrafficlightid",
-           t."isdispatchlayer",
-           t."stocklocationfullname",
-           t."isgasregulator"
-    FROM dbo."asset" t
-    WHERE ($1 IS NULL OR t."assetid" = $1)
-    ORDER BY t."assetid"
-$$;
-
 -- Silos/Asset_DispatchPalletList
 CREATE TYPE dbo."usp_getasset_dispatchpalletlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "dispatchlayerstocklocationid" integer, "dispatchpalletstocklocationid" integer, "modelgroupname" text, "ownerclientname" text, "salesorderno" integer, "servicecontractname" text, "dispatchapprovedstatusname" text, "criticalfailurecategoryname" text, "dispatchlayerstocklocationno" text, "dispatchorderno" integer, "trafficlightid" integer, "assetstatusname" text, "returnreasonname" text);
 CREATE FUNCTION dbo."usp_getasset_dispatchpalletlist"("dispatchlayerstocklocationid" integer DEFAULT NULL, "dispatchpalletstocklocationid" integer DEFAULT NULL)
@@ -8286,24 +8255,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagecount_row" LANGUAGE sql STABLE 
       AND (NOT coalesce($11, false) OR t."isstockcagerepatriation")
       AND ($12 IS NULL OR t."stockcageownerclientid" = $12)
       AND ($13 IS NULL OR t."stockcagereturnreasonid" = $13)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_SuggestedDispatchPallet
-CREATE TYPE dbo."usp_getstocklocation_suggesteddispatchpallet_row" AS ("assetid" integer, "dispatchorderid" integer, "dispatchpalletstocklocationid" integer, "dispatchpalletstocklocationname" text, "layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_suggesteddispatchpallet"("assetid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_suggesteddispatchpallet_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."dispatchorderid",
-           t."dispatchpalletstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpalletstocklocationid"),
-           t."layercount",
-           t."parentstocklocationfullname",
-           t."stockcagestocklocationid"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."assetid" = $1)
-      AND ($2 IS NULL OR t."dispatchorderid" = $2)
-      AND ($3 IS NULL OR t."stockcagestocklocationid" = $3)
     ORDER BY t."stocklocationid"
 $$;
 
