@@ -3415,22 +3415,6 @@ $$;
 -- DispatchLoad
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/DispatchLoad
-CREATE TYPE dbo."usp_getdispatchload_row" AS ("dispatchdate" date, "dispatchloadid" integer, "drivername" text, "haulierid" integer, "loadtypeid" integer, "notes" text, "vehiclereg" text);
-CREATE FUNCTION dbo."usp_getdispatchload"("dispatchloadid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchload_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchdate",
-           t."dispatchloadid",
-           t."drivername",
-           t."haulierid",
-           t."loadtypeid",
-           t."notes",
-           t."vehiclereg"
-    FROM dbo."dispatchload" t
-    WHERE ($1 IS NULL OR t."dispatchloadid" = $1)
-    ORDER BY t."dispatchloadid"
-$$;
-
 -- Silos/DispatchLoad_SimpleList
 CREATE TYPE dbo."usp_getdispatchload_simplelist_row" AS ("dispatchloadid" integer, "dispatchloadnotext" text, "isallopen" boolean);
 CREATE FUNCTION dbo."usp_getdispatchload_simplelist"("isallopen" boolean DEFAULT NULL)

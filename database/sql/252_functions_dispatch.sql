@@ -247,7 +247,7 @@ $$;
 CREATE TYPE dbo."usp_getdispatchorder_stockcagevalidate_row" AS ("isactive" boolean, "iswholestockcage" boolean, "dispatchorderid" integer, "hasdispatchorderstocklocation" boolean, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "locationid" integer, "locationname" text, "pickedmovementcount" integer, "totalassetcount" integer, "isempty" boolean);
 CREATE FUNCTION dbo.usp_GetDispatchOrder_StockCageValidate(DispatchOrderID integer DEFAULT NULL, StockCageStockLocationName text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getdispatchorder_stockcagevalidate_row" LANGUAGE sql STABLE AS $$
-    SELECT true, c.total > 0 AND c.mine = c.total, $1, c.mine > 0, dbo.StockCage_ID($2), $2, c.locationid,
+    SELECT true, c.total > 0 AND c.mine = c.total, $1, c.mine + c.picked > 0, dbo.StockCage_ID($2), $2, c.locationid,
            (SELECT x.locationname FROM dbo.location x WHERE x.locationid = c.locationid), c.picked, c.total, c.total = 0
     FROM (SELECT count(*) FILTER (WHERE dbo.SalesOrderLine_IsInStock(l) AND coalesce(l.dispatchapprovedstatusid, 0) < 2)::int AS total,
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid = 1 AND dbo.SalesOrderLine_IsInStock(l))::int AS mine,
