@@ -3574,32 +3574,6 @@ RETURNS SETOF dbo."usp_getdispatchorder_bydispatchloadid_row" LANGUAGE sql STABL
     ORDER BY t."dispatchorderid"
 $$;
 
--- Silos/DispatchOrder_DispatchList, DispatchOrder_InvalidImport
-CREATE TYPE dbo."usp_getdispatchorder_dispatchlist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "dispatcheddate" date, "dispatchedfromstockcagestocklocationcount" integer, "dispatchorderid" integer, "dispatchordertypename" text, "salesorderlinecount" integer, "trafficlightid" integer, "dispatchtoclientname" text, "dispatchordernotext" text, "hasnonzerotransportcostdispatchloadorder" boolean, "assetserialno" text, "dispatchorderimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
-CREATE FUNCTION dbo."usp_getdispatchorder_dispatchlist"("dispatcheddatefrom" date DEFAULT NULL, "dispatcheddateto" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "hasnonzerotransportcostdispatchloadorder" boolean DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_dispatchlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatcheddate",
-           t."dispatchedfromstockcagestocklocationcount",
-           t."dispatchorderid",
-           (SELECT x."dispatchordertypename" FROM dbo."dispatchordertype" x WHERE x."dispatchordertypeid" = t."dispatchordertypeid"),
-           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."dispatchorderid" = t."dispatchorderid"),
-           t."trafficlightid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
-           t."dispatchordernotext",
-           t."hasnonzerotransportcostdispatchloadorder",
-           t."assetserialno",
-           t."dispatchorderimportid",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage"
-    FROM dbo."dispatchorder" t
-    WHERE ($3 IS NULL OR t."consignmentclientid" = $3)
-      AND ($5 IS NULL OR t."dispatchorderid" = $5)
-    ORDER BY t."dispatchorderid"
-$$;
-
 -- Silos/DispatchOrder_IsUpdated
 CREATE FUNCTION dbo."usp_processdispatchorder_isupdated"("dispatchorderid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
