@@ -361,6 +361,9 @@ BEGIN
     WHERE l.salesorderlineid = ANY (v_ids);
     UPDATE dbo.asset a SET assetstatusid = 7, isinstock = false
     WHERE a.assetid IN (SELECT l.assetid FROM dbo.salesorderline l WHERE l.salesorderlineid = ANY (v_ids));
+    UPDATE dbo.stocklocation s SET stocklocationstatusid = 8
+    WHERE s.stocklocationtypeid = 8 AND upper(coalesce(s.stockcagestocklocationname, 'P' || s.stocklocationid)) IN
+          (SELECT upper(l.dispatchpalletstocklocationname) FROM dbo.salesorderline l WHERE l.salesorderlineid = ANY (v_ids));
     UPDATE dbo.dispatchload dl SET dispatchdate = v_date, filterdispatchloadstatusid = 3, trafficlightid = 1,
         dispatchloadstatusname = (SELECT s.dispatchloadstatusname FROM dbo.dispatchloadstatus s WHERE s.dispatchloadstatusid = 3)
     WHERE dl.dispatchloadid = $1;
