@@ -1,0 +1,170 @@
+' Dispatch orders (issue 19) through the Silos their screens call, as the screens call them, against the program's
+' own database (DatabaseFixture): the dispatch order import and the undo-dispatch-approval import, the pick dialog
+' onto a dispatch pallet, the pallet put on a dispatch load and the load dispatched. The helpers are OrdersTests'.
+Imports System.IO
+Imports GALROREN.Common.DAL
+Imports GALROREN.Common.Helpers.FileImportHelper
+Imports GALROREN.Common.Helpers.FileImportHelper.Model
+Imports OfficeOpenXml
+Imports Xunit
+
+<Collection("database")>
+Public Class DispatchTests
+
+  Private ReadOnly _db As DatabaseFixture
+
+  Public Sub New(db As DatabaseFixture)
+    _db = db
+  End Sub
+
+  ''' <summary>A dispatch order of the order's client with its address, as Dispatch Order Details saves it.</summary>
+  Private Function NewDispatchOrder(dal As AppDBService, clientId As Integer) As Integer
+    Dim addressId = CInt(dal.Address.Save("9 Quay Street", Nothing, Nothing, Nothing, Nothing, "HU2 2BB", "Hull").ReturnValue)
+    Scalar(_db, "UPDATE dbo.Client SET MainAddressID = @p0 WHERE ClientID = @p1", addressId, clientId)
+    ' The address drop-down offers the dispatch-to client's address by its short text.
+    Dim offered = dal.Address_ByDispatchOrderID.Get(clientId, Nothing).Data.Rows(0)
+    Assert.Equal("9 Quay Street, Hull, HU2 2BB", offered.Field(Of String)("ShortAddressText"))
+    Dim saved = dal.DispatchOrder.Save("PO-1", clientId, Nothing, Nothing, clientId, Nothing, addressId, True, 1, False, Nothing)
+    Assert.True(saved.Success, saved.ErrorMessage)
+    Assert.True(dal.DispatchOrder_CalcTotals.Execute(CInt(saved.ReturnValue)).Success)
+    Return CInt(saved.ReturnValue)
+  End Function
+
+  ''' <summary>Reads the workbook's serial numbers into the import table as the two import editors do.</summary>
+  Private Sub StageImport(table As String, header As String, dispatchOrderId As Integer, ParamArray serials() As String)
+    Dim workbook = Path.Combine(Path.GetTempPath(), $"{table}-{Guid.NewGuid():N}.xlsx")
+    Using package As New ExcelPackage(New FileInfo(workbook))
+      Dim sheet = package.Workbook.Worksheets.Add("Assets")
+      sheet.Cells(1, 1).Value = header
+      For i = 0 To serials.Length - 1
+        sheet.Cells(i + 2, 1).Value = serials(i)
+      Next
+      package.Save()
+    End Using
+    Dim model As New ImportFileModel(workbook, Nothing, False, 1, 2)
+    model.AddColumn("RowNo", Nothing, GetType(Integer))
+    model.AddColumn("AssetSerialNo", header, GetType(String), 25, True)
+    model.AddColumn("IsValid", Nothing, GetType(Boolean))
+    model.AddColumn("ErrorMessage", Nothing, GetType(String))
+    Dim helper As New ExcelImportHelper(model)
+    Assert.True(helper.Import(Function(n, row) New SaveRowResult(Nothing, True)).IsSuccess)
+    helper.ImportData.Columns.Add("DispatchOrderID", GetType(Integer))
+    For Each row As DataRow In helper.ImportData.Rows
+      row.SetField("DispatchOrderID", dispatchOrderId)
+    Next
+    Dim copied = helper.SQLBulkCopy(table)
+    Assert.True(copied.IsSuccess, copied.ErrorMessage)
+    File.Delete(workbook)
+  End Sub
+
+  ''' <summary>
+  ''' The dispatch order import: an asset not of the client and a repeated serial number are invalid with their
+  ''' reasons and block the commit; once discarded, the valid asset is approved onto the order. The undo import then
+  ''' counts its own valid and invalid rows on the order (the import screen's tabs) and takes the asset off again.
+  ''' </summary>
+  <Fact>
+  Public Sub DispatchOrderImportSplitsCommitsAndIsUndoneByItsOwnImport()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Dispatch import " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    CheckIn(dal, order.SalesOrderID, "DIC-" & order.SalesOrderID, "DIM-1-" & order.SalesOrderID, "DIM-2-" & order.SalesOrderID)
+    Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
+    Dim one = "DIM-1-" & order.SalesOrderID, two = "DIM-2-" & order.SalesOrderID
+
+    StageImport("DispatchOrderImport", "Serial No *", dispatchOrderId, one, "NO-SUCH-ASSET", two, two)
+    Assert.True(dal.DispatchOrderImport_Validate.Execute(dispatchOrderId).Success)
+    Assert.Equal({one}, dal.DispatchOrder_ValidImport.Get(dispatchOrderId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")))
+    Dim reasons = dal.DispatchOrder_InvalidImport.Get(dispatchOrderId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("ErrorMessage")).ToList()
+    Assert.Contains("The serial number is not an asset of the consignment client in stock", reasons)
+    Assert.Contains("The serial number is in the file more than once", reasons)
+    Assert.StartsWith("*All invalid rows", dal.DispatchOrderImport_Commit.Execute(dispatchOrderId).ErrorMessage)
+    Assert.True(dal.DispatchOrderImport_DeleteInvalid.Execute(dispatchOrderId).Success)
+    Assert.True(dal.DispatchOrderImport_Commit.Execute(dispatchOrderId).Success)
+    dal.ExpireAllCache()
+    Assert.Equal(1, dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of Integer)("TotalAssetCount"))
+
+    StageImport("UndoDispatchApprovalImport", "Serial No", dispatchOrderId, one, two)
+    Assert.True(dal.UndoDispatchApprovalImport_Validate.Execute(dispatchOrderId).Success)
+    dal.ExpireAllCache()
+    Dim shown = dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0)
+    Assert.Equal(1, shown.Field(Of Integer)("UndoDispatchApprovalImport_ValidCount"))
+    Assert.True(shown.Field(Of Boolean)("HasUndoDispatchApprovalImport_InvalidImport"))
+    Assert.True(dal.UndoDispatchApprovalImport_DeleteInvalid.Execute(dispatchOrderId).Success)
+    Assert.True(dal.UndoDispatchApproval_Commit.Execute(dispatchOrderId).Success)
+    Assert.Equal(0L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)))
+  End Sub
+
+  ''' <summary>
+  ''' Picking by the pick dialog: the scanned asset of an order made available to pick goes on a new dispatch pallet,
+  ''' which, closed, is offered to a dispatch load; put on the load and dispatched, the asset is Dispatched, the load
+  ''' shows it and the pallet is Dispatched. An open pallet is not offered to a load.
+  ''' </summary>
+  <Fact>
+  Public Sub PickedPalletIsLoadedOnceClosedAndDispatched()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Dispatch pick " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim serial = "DPK-" & order.SalesOrderID
+    CheckIn(dal, order.SalesOrderID, "DPC-" & order.SalesOrderID, serial)
+    Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
+    Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial))
+    Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
+    Assert.True(dal.DispatchOrder_AvailableToProcess.Execute(dispatchOrderId, False).Success)
+
+    Dim asset = dal.Asset_DispatchOrderProcessing.Get(CInt(Scalar(_db, "SELECT AssetID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId))).Data.Rows(0)
+    Assert.True(asset.Field(Of Boolean)("IsAssetDispatchOrderAvailableToProcess"))
+    Assert.Equal(dispatchOrderId, asset.Field(Of Integer?)("DispatchOrderID"))
+    Assert.True(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 1, Nothing, "R1").Success)
+    Dim pallet = dal.StockLocation_SuggestedDispatchPallet.Get(asset.Field(Of Integer)("AssetID"), dispatchOrderId).Data.Rows(0)
+    Dim palletId = pallet.Field(Of Integer)("DispatchPalletStockLocationID")
+    Dim picked = dal.SalesOrderLine_DispatchLayerStockLocationID.Execute("1", pallet.Field(Of String)("DispatchPalletStockLocationName"), Nothing, lineId, dispatchOrderId, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(picked.Success, picked.ErrorMessage)
+
+    Dim offered = Function() dal.StockLocation_DispatchPalletIsCompleteOrClosedList.Get(dispatchOrderId, Nothing, Nothing, Nothing).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("DispatchPalletStockLocationID")).ToList()
+    Assert.DoesNotContain(palletId, offered())
+    Assert.True(dal.StockLocation_CloseDispatchPallet.Execute(False, palletId).Success)
+    dal.ExpireAllCache()
+    Assert.Contains(palletId, offered())
+
+    Dim load = dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDE", Nothing, False)
+    Assert.True(load.Success, load.ErrorMessage)
+    Dim loadId = CInt(load.ReturnValue)
+    Assert.True(dal.StockLocation_AssignDispatchPalletDispatchLoadID.Execute(loadId, palletId, False).Success)
+    Assert.True(dal.DispatchLoad_Dispatch.Execute(loadId).Success)
+    dal.ExpireAllCache()
+    Dim shown = dal.DispatchLoad.Get(loadId).Data.Rows(0)
+    Assert.Equal("Dispatched", shown.Field(Of String)("DispatchLoadStatusName"))
+    Assert.Equal(1, shown.Field(Of Integer)("AssetCount"))
+    Assert.False(shown.Field(Of Boolean)("IsAllOpen"))
+    Assert.Equal(7, CInt(Scalar(_db, "SELECT AssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId)))
+    Assert.Equal("Dispatched", dal.StockLocation_DispatchPallet.Get(palletId).Data.Rows(0).Field(Of String)("StockLocationStatusName"))
+  End Sub
+
+End Class
+
+''' <summary>The tab strip of the import details screens (003's own TabStrip).</summary>
+Public Class HiddenTabTests
+
+  ''' <summary>
+  ''' A screen whose first refresh selects its invalid-rows tab while that tab is hidden gets no TabChanged (its
+  ''' handler refreshes and selects it again: it would never end); selecting the default tab raises TabChanged so
+  ''' the tab now shown loads.
+  ''' </summary>
+  <Fact>
+  Public Sub SelectingAHiddenTabRaisesNothingAndTheDefaultTabLoads()
+    Dim valid As New RalnoRo.WinForms.Layout.Tabs.Tab With {.Name = "Valid"}, invalid As New RalnoRo.WinForms.Layout.Tabs.Tab With {.Name = "Invalid"}
+    Dim strip As New RalnoRo.WinForms.Layout.Tabs.TabStrip(New List(Of RalnoRo.WinForms.Layout.Tabs.Tab)({valid, invalid}), "Valid")
+    strip.AddTabToTabDock("Valid", New System.Windows.Forms.Panel)
+    strip.AddTabToTabDock("Invalid", New System.Windows.Forms.Panel)
+    strip.SelectTab("Invalid")
+    Dim changes = 0
+    AddHandler strip.TabChanged, Sub(s, e) changes += 1
+
+    strip.SelectDefaultTab()
+    Assert.Equal(1, changes)
+    invalid.ControlPermissions.StatePermissionType = RalnoRo.WinForms.Security.PermissionType.Hidden
+    invalid.ControlPermissions.ApplyPermissionType()
+    strip.SelectTab("Invalid")
+    Assert.Equal(1, changes)
+    Assert.Equal("Valid", strip.SelectedTab)
+  End Sub
+
+End Class
