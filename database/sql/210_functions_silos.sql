@@ -5005,18 +5005,6 @@ RETURNS SETOF dbo."usp_getrepatassetaction_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/RepatAssetAction
-CREATE FUNCTION dbo."usp_saverepatassetaction"("actiontext" text DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, INOUT "repatassetactionid" integer DEFAULT NULL, "claimownershipynanswerid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."repatassetaction" AS t ("actiontext", "ownerclientid", "claimownershipynanswerid") VALUES ($1, $2, $4) RETURNING t."repatassetactionid" INTO "usp_saverepatassetaction"."repatassetactionid";
-    ELSE
-        UPDATE dbo."repatassetaction" AS t SET "actiontext" = $1, "ownerclientid" = $2, "claimownershipynanswerid" = $4 WHERE t."repatassetactionid" = $3;
-    END IF;
-END $$;
-
--- Silos/RepatAssetAction
 CREATE FUNCTION dbo."usp_deleterepatassetaction"("repatassetactionid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column

@@ -129,7 +129,7 @@ BEGIN
         compositeownerclientid = CASE WHEN a.claimownershipynanswer_isyes THEN a.ownerclientid ELSE l.compositeownerclientid END
     FROM dbo.repatassetactionimport i
     WHERE i."RepatAssetActionID" = $1 AND i."IsValid" AND upper(l.assetserialno) = upper(i."AssetSerialNo") AND dbo.SalesOrderLine_IsInStock(l);
-    UPDATE dbo.repatassetaction x SET commitedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'), trafficlightid = 1
+    UPDATE dbo.repatassetaction x SET commitedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'), trafficlightid = 1, importstatusid = 2
     WHERE x.repatassetactionid = $1;
     DELETE FROM dbo.repatassetactionimport i WHERE i."RepatAssetActionID" = $1;
     PERFORM dbo.RepatAssetAction_SetCounts($1);

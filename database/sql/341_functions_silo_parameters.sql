@@ -370,6 +370,6 @@ RETURNS SETOF dbo."usp_getynanswer_yesno_row" LANGUAGE sql STABLE AS $$
            t."isno",
            t."isyes"
     FROM dbo."ynanswer" t
-    WHERE ($1 IS NULL OR t."ynanswerid" = $1)
+    WHERE ($1 IS NULL OR t."ynanswerid" = $1) AND (t."isyes" OR t."isno")
     ORDER BY t."ynanswerid"
 $$;

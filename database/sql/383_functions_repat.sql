@@ -1,0 +1,25 @@
+-- Repat asset actions (Import Repat Assets Action File, RepatAssetAction.Editor; Repat Asset Imports), written by
+-- hand: the Yes/No answers the screens offer are flagged, and an action keeps whether its assets belong to the owner
+-- (the commit in 256 gives them to the owner then), its short text, when it was added and its import status
+-- (Pending until committed). 210_functions_silos.sql leaves this procedure to this file.
+
+UPDATE dbo.ynanswer a SET isyes = (a.ynanswername = 'Yes'), isno = (a.ynanswername = 'No')
+WHERE a.isyes IS DISTINCT FROM (a.ynanswername = 'Yes') OR a.isno IS DISTINCT FROM (a.ynanswername = 'No');
+
+CREATE FUNCTION dbo.usp_SaveRepatAssetAction(ActionText text DEFAULT NULL, OwnerClientID integer DEFAULT NULL,
+        INOUT RepatAssetActionID integer DEFAULT NULL, ClaimOwnershipYNAnswerID integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+DECLARE
+    v_yes boolean := (SELECT a.isyes FROM dbo.ynanswer a WHERE a.ynanswerid = $4);
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo.repatassetaction AS t (actiontext, ownerclientid, claimownershipynanswerid, addedtext, importstatusid, trafficlightid)
+        VALUES ($1, $2, $4, to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'), 1, 2)
+        RETURNING t.repatassetactionid INTO usp_SaveRepatAssetAction.RepatAssetActionID;
+    ELSE
+        UPDATE dbo.repatassetaction t SET actiontext = $1, ownerclientid = $2, claimownershipynanswerid = $4 WHERE t.repatassetactionid = $3;
+    END IF;
+    UPDATE dbo.repatassetaction t SET claimownershipynanswer_isyes = coalesce(v_yes, false),
+        claimownershipynanswer_isno = NOT coalesce(v_yes, true), shortactiontext = left($1, 50)
+    WHERE t.repatassetactionid = usp_SaveRepatAssetAction.RepatAssetActionID;
+END $$;
