@@ -23,3 +23,12 @@ BEGIN
         claimownershipynanswer_isno = NOT coalesce(v_yes, true), shortactiontext = left($1, 50)
     WHERE t.repatassetactionid = usp_SaveRepatAssetAction.RepatAssetActionID;
 END $$;
+
+-- RepatAssetAction.Details checks its title, "Repat Assets Action Import", as its security group; the Admin and
+-- System roles have full access to it as to every group.
+INSERT INTO dbo.DBSecurityGroup (SecurityGroupID, SecurityGroupName, AdminName, IsSystem, IsUniversalFullAccess, IsUserConfigurable)
+VALUES (1383, 'Repat Assets Action Import', 'RepatAssetsActionImport', false, false, true)
+ON CONFLICT (SecurityGroupID) DO NOTHING;
+INSERT INTO dbo.DBUserRoleSecurity (UserRoleID, SecurityGroupID, PermissionTypeID)
+SELECT r.UserRoleID, 1383, 1 FROM dbo.DBUserRole r WHERE r.UserRoleID IN (1, 2)
+ON CONFLICT (UserRoleID, SecurityGroupID) DO NOTHING;
