@@ -4982,29 +4982,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/RepatAssetAction
-CREATE TYPE dbo."usp_getrepatassetaction_row" AS ("actiontext" text, "hasrepatassetactionimport_invalidimport" boolean, "hasrepatassetactionimport_validimport" boolean, "ownerclientid" integer, "repatassetactionid" integer, "repatassetactionimport_invalidcount" integer, "repatassetactionimport_validcount" integer, "ownerclientname" text, "claimownershipynanswer_isyes" text, "claimownershipynanswerid" integer, "claimownershipynanswer_isno" text, "claimownershipynanswername" text, "salesorderlinechangelogcount" integer, "commitedtext" text);
-CREATE FUNCTION dbo."usp_getrepatassetaction"("repatassetactionid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatassetaction_row" LANGUAGE sql STABLE AS $$
-    SELECT t."actiontext",
-           t."hasrepatassetactionimport_invalidimport",
-           t."hasrepatassetactionimport_validimport",
-           t."ownerclientid",
-           t."repatassetactionid",
-           t."repatassetactionimport_invalidcount",
-           t."repatassetactionimport_validcount",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."claimownershipynanswer_isyes",
-           t."claimownershipynanswerid",
-           t."claimownershipynanswer_isno",
-           (SELECT x."ynanswername" FROM dbo."ynanswer" x WHERE x."ynanswerid" = t."claimownershipynanswerid"),
-           t."salesorderlinechangelogcount",
-           t."commitedtext"
-    FROM dbo."repatassetaction" t
-    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
-    ORDER BY t."repatassetactionid"
-$$;
-
--- Silos/RepatAssetAction
 CREATE FUNCTION dbo."usp_deleterepatassetaction"("repatassetactionid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column

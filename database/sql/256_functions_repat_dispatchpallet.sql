@@ -125,8 +125,8 @@ BEGIN
     SELECT * INTO a FROM dbo.repatassetaction x WHERE x.repatassetactionid = $1;
     UPDATE dbo.salesorderline l SET repatassetactionid = $1, hasrepatassetactionid = $1,
         suggestedownerclientid = coalesce(a.ownerclientid, l.suggestedownerclientid),
-        ownerclientid = CASE WHEN a.claimownershipynanswer_isyes THEN a.ownerclientid ELSE l.ownerclientid END,
-        compositeownerclientid = CASE WHEN a.claimownershipynanswer_isyes THEN a.ownerclientid ELSE l.compositeownerclientid END
+        ownerclientid = CASE WHEN a.claimownershipynanswer_isyes::boolean THEN a.ownerclientid ELSE l.ownerclientid END,
+        compositeownerclientid = CASE WHEN a.claimownershipynanswer_isyes::boolean THEN a.ownerclientid ELSE l.compositeownerclientid END
     FROM dbo.repatassetactionimport i
     WHERE i."RepatAssetActionID" = $1 AND i."IsValid" AND upper(l.assetserialno) = upper(i."AssetSerialNo") AND dbo.SalesOrderLine_IsInStock(l);
     UPDATE dbo.repatassetaction x SET commitedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'), trafficlightid = 1, importstatusid = 2

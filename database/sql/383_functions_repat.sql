@@ -32,3 +32,17 @@ ON CONFLICT (SecurityGroupID) DO NOTHING;
 INSERT INTO dbo.DBUserRoleSecurity (UserRoleID, SecurityGroupID, PermissionTypeID)
 SELECT r.UserRoleID, 1383, 1 FROM dbo.DBUserRole r WHERE r.UserRoleID IN (1, 2)
 ON CONFLICT (UserRoleID, SecurityGroupID) DO NOTHING;
+
+-- The action as its details screen reads it: whether its assets belong to the owner as Yes/No flags.
+CREATE TYPE dbo."usp_getrepatassetaction_row" AS ("actiontext" text, "hasrepatassetactionimport_invalidimport" boolean, "hasrepatassetactionimport_validimport" boolean, "ownerclientid" integer, "repatassetactionid" integer, "repatassetactionimport_invalidcount" integer, "repatassetactionimport_validcount" integer, "ownerclientname" text, "claimownershipynanswer_isyes" boolean, "claimownershipynanswerid" integer, "claimownershipynanswer_isno" boolean, "claimownershipynanswername" text, "salesorderlinechangelogcount" integer, "commitedtext" text);
+CREATE FUNCTION dbo.usp_GetRepatAssetAction(RepatAssetActionID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getrepatassetaction_row" LANGUAGE sql STABLE AS $$
+    SELECT t.actiontext, coalesce(t.hasrepatassetactionimport_invalidimport, false), coalesce(t.hasrepatassetactionimport_validimport, false),
+           t.ownerclientid, t.repatassetactionid, coalesce(t.repatassetactionimport_invalidcount, 0), coalesce(t.repatassetactionimport_validcount, 0),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid),
+           coalesce(y.isyes, false), t.claimownershipynanswerid, coalesce(y.isno, false), y.ynanswername,
+           (SELECT count(*)::int FROM dbo.salesorderline l WHERE l.repatassetactionid = t.repatassetactionid), t.commitedtext
+    FROM dbo.repatassetaction t LEFT JOIN dbo.ynanswer y ON y.ynanswerid = t.claimownershipynanswerid
+    WHERE ($1 IS NULL OR t.repatassetactionid = $1)
+    ORDER BY t.repatassetactionid
+$$;
