@@ -56,18 +56,6 @@ BEGIN
     DELETE FROM dbo."address" t WHERE t."addressid" = $1;
 END $$;
 
--- Silos/Address_ByDispatchOrderID
-CREATE TYPE dbo."usp_getaddress_bydispatchorderid_row" AS ("addressid" integer, "clientid" integer, "dispatchorderid" integer, "shortaddresstext" text);
-CREATE FUNCTION dbo."usp_getaddress_bydispatchorderid"("clientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getaddress_bydispatchorderid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addressid",
-           t."clientid",
-           t."dispatchorderid",
-           t."shortaddresstext"
-    FROM dbo."address" t
-    ORDER BY t."addressid"
-$$;
-
 -- Silos/Address_BySalesOrderID
 CREATE TYPE dbo."usp_getaddress_bysalesorderid_row" AS ("addressid" integer, "clientid" integer, "salesorderid" integer, "shortaddresstext" text);
 CREATE FUNCTION dbo."usp_getaddress_bysalesorderid"("clientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
@@ -187,37 +175,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_DestroyAll', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
 END $$;
-
--- Silos/Asset_DispatchOrderProcessing
-CREATE TYPE dbo."usp_getasset_dispatchorderprocessing_row" AS ("assetid" integer, "assetmodelname" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "criticalfailurecategoryname" text, "dispatchorderid" integer, "dispatchordernotext" text, "hascheckinphoto" boolean, "isassetdispatchorderavailabletoprocess" boolean, "modelgroupname" text, "ownerclientname" text, "salesorderlineid" integer, "servicecontractfullname" text, "stockcagestocklocationid" integer, "trafficlightid" integer, "workflowtypename" text, "parentstocklocationfullname" text, "workflowtypetrafficlightid" integer, "isdispatchlayer" boolean, "stocklocationfullname" text, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getasset_dispatchorderprocessing"("assetid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getasset_dispatchorderprocessing_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."dispatchorderid",
-           t."dispatchordernotext",
-           t."hascheckinphoto",
-           t."isassetdispatchorderavailabletoprocess",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."salesorderlineid",
-           t."servicecontractfullname",
-           t."stockcagestocklocationid",
-           t."trafficlightid",
-           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
-           t."parentstocklocationfullname",
-           t."workflowtypetrafficlightid",
-           t."isdispatchlayer",
-           t."stocklocationfullname",
-           t."isgasregulator"
-    FROM dbo."asset" t
-    WHERE ($1 IS NULL OR t."assetid" = $1)
-    ORDER BY t."assetid"
-$$;
 
 -- Silos/Asset_DispatchPalletList
 CREATE TYPE dbo."usp_getasset_dispatchpalletlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "dispatchlayerstocklocationid" integer, "dispatchpalletstocklocationid" integer, "modelgroupname" text, "ownerclientname" text, "salesorderno" integer, "servicecontractname" text, "dispatchapprovedstatusname" text, "criticalfailurecategoryname" text, "dispatchlayerstocklocationno" text, "dispatchorderno" integer, "trafficlightid" integer, "assetstatusname" text, "returnreasonname" text);
@@ -3216,22 +3173,6 @@ $$;
 -- DispatchLoad
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/DispatchLoad
-CREATE TYPE dbo."usp_getdispatchload_row" AS ("dispatchdate" date, "dispatchloadid" integer, "drivername" text, "haulierid" integer, "loadtypeid" integer, "notes" text, "vehiclereg" text);
-CREATE FUNCTION dbo."usp_getdispatchload"("dispatchloadid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchload_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchdate",
-           t."dispatchloadid",
-           t."drivername",
-           t."haulierid",
-           t."loadtypeid",
-           t."notes",
-           t."vehiclereg"
-    FROM dbo."dispatchload" t
-    WHERE ($1 IS NULL OR t."dispatchloadid" = $1)
-    ORDER BY t."dispatchloadid"
-$$;
-
 -- Silos/DispatchLoad_SimpleList
 CREATE TYPE dbo."usp_getdispatchload_simplelist_row" AS ("dispatchloadid" integer, "dispatchloadnotext" text, "isallopen" boolean);
 CREATE FUNCTION dbo."usp_getdispatchload_simplelist"("isallopen" boolean DEFAULT NULL)
@@ -3388,32 +3329,6 @@ RETURNS SETOF dbo."usp_getdispatchorder_bydispatchloadid_row" LANGUAGE sql STABL
            t."dispatchloadid",
            t."dispatchorderfullname"
     FROM dbo."dispatchorder" t
-    ORDER BY t."dispatchorderid"
-$$;
-
--- Silos/DispatchOrder_DispatchList, DispatchOrder_InvalidImport
-CREATE TYPE dbo."usp_getdispatchorder_dispatchlist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "dispatcheddate" date, "dispatchedfromstockcagestocklocationcount" integer, "dispatchorderid" integer, "dispatchordertypename" text, "salesorderlinecount" integer, "trafficlightid" integer, "dispatchtoclientname" text, "dispatchordernotext" text, "hasnonzerotransportcostdispatchloadorder" boolean, "assetserialno" text, "dispatchorderimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
-CREATE FUNCTION dbo."usp_getdispatchorder_dispatchlist"("dispatcheddatefrom" date DEFAULT NULL, "dispatcheddateto" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "hasnonzerotransportcostdispatchloadorder" boolean DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_dispatchlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatcheddate",
-           t."dispatchedfromstockcagestocklocationcount",
-           t."dispatchorderid",
-           (SELECT x."dispatchordertypename" FROM dbo."dispatchordertype" x WHERE x."dispatchordertypeid" = t."dispatchordertypeid"),
-           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."dispatchorderid" = t."dispatchorderid"),
-           t."trafficlightid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
-           t."dispatchordernotext",
-           t."hasnonzerotransportcostdispatchloadorder",
-           t."assetserialno",
-           t."dispatchorderimportid",
-           t."errormessage",
-           t."rowno",
-           t."shorterrormessage"
-    FROM dbo."dispatchorder" t
-    WHERE ($3 IS NULL OR t."consignmentclientid" = $3)
-      AND ($5 IS NULL OR t."dispatchorderid" = $5)
     ORDER BY t."dispatchorderid"
 $$;
 
@@ -4790,41 +4705,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAssetAction
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/RepatAssetAction
-CREATE TYPE dbo."usp_getrepatassetaction_row" AS ("actiontext" text, "hasrepatassetactionimport_invalidimport" boolean, "hasrepatassetactionimport_validimport" boolean, "ownerclientid" integer, "repatassetactionid" integer, "repatassetactionimport_invalidcount" integer, "repatassetactionimport_validcount" integer, "ownerclientname" text, "claimownershipynanswer_isyes" text, "claimownershipynanswerid" integer, "claimownershipynanswer_isno" text, "claimownershipynanswername" text, "salesorderlinechangelogcount" integer, "commitedtext" text);
-CREATE FUNCTION dbo."usp_getrepatassetaction"("repatassetactionid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatassetaction_row" LANGUAGE sql STABLE AS $$
-    SELECT t."actiontext",
-           t."hasrepatassetactionimport_invalidimport",
-           t."hasrepatassetactionimport_validimport",
-           t."ownerclientid",
-           t."repatassetactionid",
-           t."repatassetactionimport_invalidcount",
-           t."repatassetactionimport_validcount",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."claimownershipynanswer_isyes",
-           t."claimownershipynanswerid",
-           t."claimownershipynanswer_isno",
-           (SELECT x."ynanswername" FROM dbo."ynanswer" x WHERE x."ynanswerid" = t."claimownershipynanswerid"),
-           t."salesorderlinechangelogcount",
-           t."commitedtext"
-    FROM dbo."repatassetaction" t
-    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
-    ORDER BY t."repatassetactionid"
-$$;
-
--- Silos/RepatAssetAction
-CREATE FUNCTION dbo."usp_saverepatassetaction"("actiontext" text DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, INOUT "repatassetactionid" integer DEFAULT NULL, "claimownershipynanswerid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."repatassetaction" AS t ("actiontext", "ownerclientid", "claimownershipynanswerid") VALUES ($1, $2, $4) RETURNING t."repatassetactionid" INTO "usp_saverepatassetaction"."repatassetactionid";
-    ELSE
-        UPDATE dbo."repatassetaction" AS t SET "actiontext" = $1, "ownerclientid" = $2, "claimownershipynanswerid" = $4 WHERE t."repatassetactionid" = $3;
-    END IF;
-END $$;
 
 -- Silos/RepatAssetAction
 CREATE FUNCTION dbo."usp_deleterepatassetaction"("repatassetactionid" integer DEFAULT NULL)
@@ -6985,104 +6865,6 @@ RETURNS SETOF dbo."usp_getstocklocation_checkinarea_row" LANGUAGE sql STABLE AS 
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_DispatchPallet
-CREATE TYPE dbo."usp_getstocklocation_dispatchpallet_row" AS ("dispatchpalletmovementcount" integer, "dispatchpalletstocklocationid" integer, "isactive" boolean, "isclosed" boolean, "iscomplete" boolean, "isempty" boolean, "isnotclosed" boolean, "layercount" integer, "locationid" integer, "locationname" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "stocklocationstocklocationname" text, "trafficlightid" integer, "dispatchorderid" integer, "parentstocklocationname" text, "dispatchloadid" integer, "subtitletext" text, "addedtext" text, "closedtext" text, "completedtext" text, "isonload" boolean, "totalmovementcount" integer, "salesorderline_isinstockcount" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_dispatchpallet"("stocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_dispatchpallet_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchpalletmovementcount",
-           t."dispatchpalletstocklocationid",
-           t."isactive",
-           t."isclosed",
-           t."iscomplete",
-           t."isempty",
-           t."isnotclosed",
-           t."layercount",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
-           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."trafficlightid",
-           t."dispatchorderid",
-           t."parentstocklocationname",
-           t."dispatchloadid",
-           t."subtitletext",
-           t."addedtext",
-           t."closedtext",
-           t."completedtext",
-           t."isonload",
-           t."totalmovementcount",
-           t."salesorderline_isinstockcount"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."stocklocationid" = $1)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_DispatchPallet
-CREATE FUNCTION dbo."usp_savestocklocation_dispatchpallet"("isactive" boolean DEFAULT NULL, "layercount" integer DEFAULT NULL, INOUT "dispatchpalletstocklocationid" integer DEFAULT NULL, "dispatchloadid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."stocklocation" ("isactive", "layercount", "dispatchpalletstocklocationid", "dispatchloadid") VALUES (coalesce($1, false), $2, $3, $4);
-END $$;
-
--- Silos/StockLocation_DispatchPalletIsCompleteOrClosedList
-CREATE TYPE dbo."usp_getstocklocation_dispatchpalletiscompleteorclosedlist_row" AS ("dispatchorderid" integer, "dispatchpalletstocklocationid" integer, "dispatchpalletstocklocationname" text, "layercount" integer, "locationid" integer, "locationname" text, "stocklocationstatusname" text, "stocklocationstocklocationid" integer, "stocklocationstocklocationname" text, "trafficlightid" integer, "isselected" boolean, "dispatchorderfullname" text, "salesorderline_isinstockcount" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_dispatchpalletiscompleteorclosedlist"("dispatchorderid" integer DEFAULT NULL, "dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_dispatchpalletiscompleteorclosedlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchorderid",
-           t."dispatchpalletstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpalletstocklocationid"),
-           t."layercount",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
-           t."stocklocationstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."trafficlightid",
-           t."isselected",
-           t."dispatchorderfullname",
-           t."salesorderline_isinstockcount"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
-      AND ($3 IS NULL OR t."locationid" = $3)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_DispatchPalletList
-CREATE TYPE dbo."usp_getstocklocation_dispatchpalletlist_row" AS ("addedtext" text, "dispatchpalletstocklocationid" integer, "dispatchpalletstocklocationname" text, "layercount" integer, "locationid" integer, "locationname" text, "stocklocationstatusname" text, "stocklocationstocklocationname" text, "trafficlightid" integer, "dispatchorderid" integer, "dispatchloadid" integer, "isactive" boolean, "dispatchloadnotext" text, "dispatchtoshortaddress" text, "dispatchtoclientid" integer, "dispatchtoclientname" text, "consignmentclientname" text, "dispatchorderno" integer, "stocklocationstocklocationid" integer, "filterstocklocationstatusid" integer, "dispatchorderstatusname" text, "salesorderline_isinstockcount" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_dispatchpalletlist"("dispatchpalletstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "dispatchloadid" integer DEFAULT NULL, "dispatchtoclientid" integer DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL, "filterstocklocationstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_dispatchpalletlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedtext",
-           t."dispatchpalletstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpalletstocklocationid"),
-           t."layercount",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationstocklocationid"),
-           t."trafficlightid",
-           t."dispatchorderid",
-           t."dispatchloadid",
-           t."isactive",
-           t."dispatchloadnotext",
-           t."dispatchtoshortaddress",
-           t."dispatchtoclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatchorderno",
-           t."stocklocationstocklocationid",
-           t."filterstocklocationstatusid",
-           t."dispatchorderstatusname",
-           t."salesorderline_isinstockcount"
-    FROM dbo."stocklocation" t
-    WHERE ($2 IS NULL OR t."locationid" = $2)
-      AND ($3 IS NULL OR t."dispatchorderid" = $3)
-      AND ($4 IS NULL OR t."dispatchloadid" = $4)
-    ORDER BY t."stocklocationid"
-$$;
-
 -- Silos/StockLocation_HandlingUnit
 CREATE FUNCTION dbo."usp_savestocklocation_handlingunit"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -7123,24 +6905,6 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagecount_row" LANGUAGE sql STABLE 
       AND (NOT coalesce($11, false) OR t."isstockcagerepatriation")
       AND ($12 IS NULL OR t."stockcageownerclientid" = $12)
       AND ($13 IS NULL OR t."stockcagereturnreasonid" = $13)
-    ORDER BY t."stocklocationid"
-$$;
-
--- Silos/StockLocation_SuggestedDispatchPallet
-CREATE TYPE dbo."usp_getstocklocation_suggesteddispatchpallet_row" AS ("assetid" integer, "dispatchorderid" integer, "dispatchpalletstocklocationid" integer, "dispatchpalletstocklocationname" text, "layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer);
-CREATE FUNCTION dbo."usp_getstocklocation_suggesteddispatchpallet"("assetid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "stockcagestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocation_suggesteddispatchpallet_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."dispatchorderid",
-           t."dispatchpalletstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpalletstocklocationid"),
-           t."layercount",
-           t."parentstocklocationfullname",
-           t."stockcagestocklocationid"
-    FROM dbo."stocklocation" t
-    WHERE ($1 IS NULL OR t."assetid" = $1)
-      AND ($2 IS NULL OR t."dispatchorderid" = $2)
-      AND ($3 IS NULL OR t."stockcagestocklocationid" = $3)
     ORDER BY t."stocklocationid"
 $$;
 

@@ -4,7 +4,7 @@
 -- cage puts the order's assets in it on a dispatch pallet (dispatch approved status 2 On Pallet); adding the
 -- order to a dispatch load and dispatching the load dispatches the picked assets (status Dispatched 7,
 -- dispatch approved status 4) and completes the orders. DispatchOrder_CalcTotals counts an order's totals from
--- its lines and import rows. 210_functions_silos.sql leaves these procedures to this file.
+-- its lines and the rows of its two imports. 210_functions_silos.sql leaves these procedures to this file.
 
 -- The pick priorities the code names (Enums.DispatchOrderPriority); 205 passes their table by (its name column
 -- is PriorityName).
@@ -27,6 +27,9 @@ BEGIN
         dispatchorderfullname = 'DO' || lpad(coalesce(o.dispatchorderno, o.dispatchorderid)::text, 6, '0')
             || coalesce(' ' || (SELECT c.clientname FROM dbo.client c WHERE c.clientid = o.dispatchtoclientid), ''),
         orderdatetime = coalesce(o.orderdatetime, localtimestamp),
+        dispatchtofulladdress = (SELECT dbo.Address_ShortText(a) FROM dbo.address a WHERE a.addressid = o.dispatchtoaddressid),
+        priorityname = (SELECT p.priorityname FROM dbo.dispatchorderpriority p WHERE p.dispatchorderpriorityid = o.dispatchorderpriorityid),
+        isnotspecifiedserialno = NOT o.isspecifiedserialno,
         totalassetcount = l.total, dispatchapprovedassetcount = l.approved, dispatchedassetcount = l.dispatched,
         pickedpercent = CASE WHEN l.total = 0 THEN 0 ELSE round(100.0 * l.picked / l.total, 2) END,
         pickedmovementcount = l.picked,
@@ -36,6 +39,11 @@ BEGIN
         dispatchorderimport_validcount = i.valid, dispatchorderimport_invalidcount = i.invalid,
         hasvalidimport = i.valid > 0, hasinvalidimport = i.invalid > 0, hasdispatchorderimport = i.valid + i.invalid > 0,
         hasnodispatchorderimport = i.valid + i.invalid = 0,
+        undodispatchapprovalimport_validcount = u.valid, undodispatchapprovalimport_invalidcount = u.invalid,
+        hasundodispatchapprovalimport_validimport = u.valid > 0, hasundodispatchapprovalimport_invalidimport = u.invalid > 0,
+        hasundodispatchapprovalimport = u.valid + u.invalid > 0, hasnoundodispatchapprovalimport = u.valid + u.invalid = 0,
+        subtitletext = 'DO' || lpad(coalesce(o.dispatchorderno, o.dispatchorderid)::text, 6, '0')
+            || coalesce(' ' || (SELECT c.clientname FROM dbo.client c WHERE c.clientid = o.dispatchtoclientid), ''),
         isnotavailabletoprocess = NOT o.isavailabletoprocess, isnotcomplete = NOT o.iscomplete,
         dispatchorderstatusname = (SELECT s.dispatchorderstatusname FROM dbo.dispatchorderstatus s WHERE s.dispatchorderstatusid =
             CASE WHEN o.iscancelled THEN 3 WHEN o.iscomplete THEN 2 WHEN l.total > 0 AND l.picked = l.total THEN 5
@@ -51,7 +59,9 @@ BEGIN
                  count(DISTINCT x.dispatchpalletstocklocationname)::int AS pallets
           FROM dbo.salesorderline x WHERE x.dispatchorderid = $1) l,
          (SELECT count(*) FILTER (WHERE d."IsValid")::int AS valid, count(*) FILTER (WHERE NOT d."IsValid")::int AS invalid
-          FROM dbo.dispatchorderimport d WHERE d."DispatchOrderID" = $1) i
+          FROM dbo.dispatchorderimport d WHERE d."DispatchOrderID" = $1) i,
+         (SELECT count(*) FILTER (WHERE d."IsValid")::int AS valid, count(*) FILTER (WHERE NOT d."IsValid")::int AS invalid
+          FROM dbo.undodispatchapprovalimport d WHERE d."DispatchOrderID" = $1) u
     WHERE o.dispatchorderid = $1;
     UPDATE dbo.dispatchload dl SET dispatchpalletcount = (SELECT count(DISTINCT x.dispatchpalletstocklocationname)::int
             FROM dbo.salesorderline x JOIN dbo.dispatchloadorder lo ON lo.dispatchorderid = x.dispatchorderid
@@ -222,15 +232,27 @@ RETURNS integer LANGUAGE sql STABLE AS $$
                     (SELECT max(l.stockcagestocklocationid) FROM dbo.salesorderline l WHERE upper(dbo.SalesOrderLine_StockCageName(l)) = upper($1)))
 $$;
 
+-- A line's location and warehouse place: its own, else its stock cage's (the cage's location and parent place).
+CREATE FUNCTION dbo.SalesOrderLine_LocationID(l dbo.salesorderline)
+RETURNS integer LANGUAGE sql STABLE AS $$
+    SELECT coalesce(l.locationid, (SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = l.stockcagestocklocationid))
+$$;
+
+CREATE FUNCTION dbo.SalesOrderLine_PlaceName(l dbo.salesorderline)
+RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT coalesce(l.stocklocationstocklocationname, (SELECT p.stocklocationname FROM dbo.stocklocation c
+                    JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid WHERE c.stocklocationid = l.stockcagestocklocationid))
+$$;
+
 CREATE TYPE dbo."usp_getdispatchorder_stockcagevalidate_row" AS ("isactive" boolean, "iswholestockcage" boolean, "dispatchorderid" integer, "hasdispatchorderstocklocation" boolean, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "locationid" integer, "locationname" text, "pickedmovementcount" integer, "totalassetcount" integer, "isempty" boolean);
 CREATE FUNCTION dbo.usp_GetDispatchOrder_StockCageValidate(DispatchOrderID integer DEFAULT NULL, StockCageStockLocationName text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getdispatchorder_stockcagevalidate_row" LANGUAGE sql STABLE AS $$
-    SELECT true, c.total > 0 AND c.mine = c.total, $1, c.mine > 0, dbo.StockCage_ID($2), $2, c.locationid,
+    SELECT true, c.total > 0 AND c.mine = c.total, $1, c.mine + c.picked > 0, dbo.StockCage_ID($2), $2, c.locationid,
            (SELECT x.locationname FROM dbo.location x WHERE x.locationid = c.locationid), c.picked, c.total, c.total = 0
     FROM (SELECT count(*) FILTER (WHERE dbo.SalesOrderLine_IsInStock(l) AND coalesce(l.dispatchapprovedstatusid, 0) < 2)::int AS total,
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid = 1 AND dbo.SalesOrderLine_IsInStock(l))::int AS mine,
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid IN (2, 3, 4))::int AS picked,
-                 max(l.locationid) AS locationid
+                 max(dbo.SalesOrderLine_LocationID(l)) AS locationid
           FROM dbo.salesorderline l WHERE upper(dbo.SalesOrderLine_StockCageName(l)) = upper($2)) c
     WHERE dbo.StockCage_ID($2) IS NOT NULL
 $$;
@@ -243,15 +265,15 @@ RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagelist_row" LANGUAGE
            c.mine = c.total, c.locationid, (SELECT x.locationname FROM dbo.location x WHERE x.locationid = c.locationid),
            c.total - c.mine - c.another, c.picked, c.layers, dbo.StockCage_ID(c.cage), c.cage, c.sl, c.total,
            CASE WHEN c.mine = 0 THEN 1 ELSE 2 END
-    FROM (SELECT dbo.SalesOrderLine_StockCageName(l) AS cage, max(l.locationid) AS locationid, max(l.handlingunitstocklocationname) AS hu,
-                 max(l.stocklocationstocklocationname) AS sl, count(DISTINCT l.stocklayerstocklocationname)::int AS layers,
+    FROM (SELECT dbo.SalesOrderLine_StockCageName(l) AS cage, max(dbo.SalesOrderLine_LocationID(l)) AS locationid, max(l.handlingunitstocklocationname) AS hu,
+                 max(dbo.SalesOrderLine_PlaceName(l)) AS sl, count(DISTINCT l.stocklayerstocklocationname)::int AS layers,
                  count(*) FILTER (WHERE coalesce(l.dispatchapprovedstatusid, 0) < 2)::int AS total,
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid = 1)::int AS mine,
                  count(*) FILTER (WHERE l.dispatchorderid <> $1 AND l.dispatchapprovedstatusid = 1)::int AS another,
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid IN (2, 3, 4))::int AS picked
           FROM dbo.salesorderline l
           WHERE dbo.SalesOrderLine_StockCageName(l) IS NOT NULL AND dbo.SalesOrderLine_IsInStock(l)
-            AND ($3 IS NULL OR l.locationid = $3)
+            AND ($3 IS NULL OR dbo.SalesOrderLine_LocationID(l) = $3)
           GROUP BY dbo.SalesOrderLine_StockCageName(l)) c
     WHERE (c.mine > 0 OR c.picked > 0) AND ($2 IS NULL OR (c.mine > 0) = $2)
     ORDER BY c.cage
@@ -264,20 +286,20 @@ CREATE FUNCTION dbo.usp_GetDispatchOrderStockLocation_StockCageFullList(Handling
         LocationID integer DEFAULT NULL, StockCageStockLocationName text DEFAULT NULL,
         DispatchOrderPriorityID integer DEFAULT NULL, StockLocationStockLocationID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" LANGUAGE sql STABLE AS $$
-    SELECT min(o.availabletoprocessdatetime)::date, max(l.handlingunitstocklocationname), max(l.locationid),
-           (SELECT x.locationname FROM dbo.location x WHERE x.locationid = max(l.locationid)),
+    SELECT min(o.availabletoprocessdatetime)::date, max(l.handlingunitstocklocationname), max(dbo.SalesOrderLine_LocationID(l)),
+           (SELECT x.locationname FROM dbo.location x WHERE x.locationid = max(dbo.SalesOrderLine_LocationID(l))),
            (SELECT x.priorityname FROM dbo.dispatchorderpriority x WHERE x.dispatchorderpriorityid = min(o.dispatchorderpriorityid)),
            dbo.StockCage_ID(dbo.SalesOrderLine_StockCageName(l)), dbo.SalesOrderLine_StockCageName(l),
-           max(l.stocklocationstocklocationname), count(*)::int, min(o.dispatchorderpriorityid),
+           max(dbo.SalesOrderLine_PlaceName(l)), count(*)::int, min(o.dispatchorderpriorityid),
            count(DISTINCT o.dispatchorderid)::int, 1, count(*)::int,
-           (SELECT min(s.stocklocationid) FROM dbo.stocklocation s WHERE s.stocklocationname = max(l.stocklocationstocklocationname))
+           (SELECT min(s.stocklocationid) FROM dbo.stocklocation s WHERE s.stocklocationname = max(dbo.SalesOrderLine_PlaceName(l)))
     FROM dbo.salesorderline l JOIN dbo.dispatchorder o ON o.dispatchorderid = l.dispatchorderid
     WHERE l.dispatchapprovedstatusid = 1 AND o.isavailabletoprocess AND dbo.SalesOrderLine_IsInStock(l)
       AND ($1 IS NULL OR upper(l.handlingunitstocklocationname) = upper($1))
-      AND ($2 IS NULL OR l.locationid = $2)
+      AND ($2 IS NULL OR dbo.SalesOrderLine_LocationID(l) = $2)
       AND ($3 IS NULL OR upper(dbo.SalesOrderLine_StockCageName(l)) = upper($3))
       AND ($4 IS NULL OR o.dispatchorderpriorityid = $4)
-      AND ($5 IS NULL OR l.stocklocationstocklocationname = (SELECT s.stocklocationname FROM dbo.stocklocation s WHERE s.stocklocationid = $5))
+      AND ($5 IS NULL OR dbo.SalesOrderLine_PlaceName(l) = (SELECT s.stocklocationname FROM dbo.stocklocation s WHERE s.stocklocationid = $5))
     GROUP BY dbo.SalesOrderLine_StockCageName(l)
     ORDER BY 10, 1, 7
 $$;
@@ -339,6 +361,9 @@ BEGIN
     WHERE l.salesorderlineid = ANY (v_ids);
     UPDATE dbo.asset a SET assetstatusid = 7, isinstock = false
     WHERE a.assetid IN (SELECT l.assetid FROM dbo.salesorderline l WHERE l.salesorderlineid = ANY (v_ids));
+    UPDATE dbo.stocklocation s SET stocklocationstatusid = 8
+    WHERE s.stocklocationtypeid = 8 AND upper(coalesce(s.stockcagestocklocationname, 'P' || s.stocklocationid)) IN
+          (SELECT upper(l.dispatchpalletstocklocationname) FROM dbo.salesorderline l WHERE l.salesorderlineid = ANY (v_ids));
     UPDATE dbo.dispatchload dl SET dispatchdate = v_date, filterdispatchloadstatusid = 3, trafficlightid = 1,
         dispatchloadstatusname = (SELECT s.dispatchloadstatusname FROM dbo.dispatchloadstatus s WHERE s.dispatchloadstatusid = 3)
     WHERE dl.dispatchloadid = $1;
