@@ -123,6 +123,12 @@ Public Class WinFormsTests
         search.ControlPermissions.ApplyPermissionType()
         Assert.True(search.Visible)
         Assert.Equal(PermissionType.FullAccess, search.ControlPermissions.CurrentPermissionType)
+
+        ' A required grid column designed read-only (Stock Locations' name) takes input; a display column does not.
+        Dim requiredColumn As New RalnoRo.WinForms.Controls.Grids.GridColumn("Name", RalnoRo.WinForms.Controls.Grids.ColumnType.Text, "Name", Nothing, Telerik.WinControls.UI.PinnedColumnPosition.None, PermissionType.Read, False, False, True, True)
+        Dim displayColumn As New RalnoRo.WinForms.Controls.Grids.GridColumn("Days", RalnoRo.WinForms.Controls.Grids.ColumnType.Text, "Days", Nothing, Telerik.WinControls.UI.PinnedColumnPosition.None, PermissionType.View)
+        Assert.Equal(PermissionType.FullAccess, requiredColumn.ControlPermissions.CurrentPermissionType)
+        Assert.Equal(PermissionType.ReadOnly, displayColumn.ControlPermissions.CurrentPermissionType)
     End Sub
 
     <Fact>

@@ -192,10 +192,13 @@ Public Class ControlPermissionHelper
   ''' input. A filter, a required control (its label's asterisk) and a control that the screen's
   ''' state or dependency code takes (ResetState, State, Dependency) follow their other layers,
   ''' which still lock or hide it. A control's hidden design names (Hidden, Deny ...) leave it
-  ''' outside the design layer, shown; only grid columns and tabs are hidden by their design.
+  ''' outside the design layer, shown; only grid columns and tabs are hidden by their design. A required grid column
+  ''' designed read-only is an input column too (Stock Locations' name, Manufacturer Models' type and model).
   ''' </summary>
   Private Function IsDesignApplied() As Boolean
     If control.IsFilter Then Return False
+    Dim column = TryCast(control, RalnoRo.WinForms.Controls.Grids.GridColumn)
+    If column IsNot Nothing AndAlso column.IsRequired AndAlso _designPermissionType = PermissionType.ReadOnly Then Return False
     Dim baseControl = TryCast(control, RalnoRo.WinForms.Controls.Base.BaseControl)
     If baseControl Is Nothing Then Return True
     Return Not baseControl.IsRequired AndAlso Not _isStateGoverned AndAlso _designPermissionType <> PermissionType.AccessDenied
