@@ -2070,43 +2070,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_kgdestroyed_row" LANGUAGE sql STABLE
     ORDER BY t."clientinvoicelineid"
 $$;
 
--- Silos/ClientInvoiceLine_Summary
-CREATE TYPE dbo."usp_getclientinvoiceline_summary_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientprice" numeric, "clientpriceid" integer, "clientpriceref" text, "hasclientprice" boolean, "hasclientpriceorfutureprocesseddate" boolean, "hasnoclientprice" boolean, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "processeddate" date, "smartmetergroupid" integer, "smartmetergroupname" text, "trafficlightid" integer, "clientinvoiceid" integer, "markuppercent" numeric, "invoiceref" text, "totalpriceexcvat" numeric, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text);
-CREATE FUNCTION dbo."usp_getclientinvoiceline_summary"("processedfromdate" date DEFAULT NULL, "processedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, "hasclientprice" boolean DEFAULT NULL, "hasnoclientprice" boolean DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoiceline_summary_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."clientprice",
-           t."clientpriceid",
-           t."clientpriceref",
-           t."hasclientprice",
-           t."hasclientpriceorfutureprocesseddate",
-           t."hasnoclientprice",
-           t."hazardgroupid",
-           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."processeddate",
-           t."smartmetergroupid",
-           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
-           t."trafficlightid",
-           t."clientinvoiceid",
-           t."markuppercent",
-           t."invoiceref",
-           t."totalpriceexcvat",
-           t."hazardousbatteryconsignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
-           t."clientinvoicelinestatusname"
-    FROM dbo."clientinvoiceline" t
-    WHERE ($12 IS NULL OR t."clientinvoiceid" = $12)
-    ORDER BY t."clientinvoicelineid"
-$$;
-
 -- Silos/ClientInvoiceLine_TonneDestroyed
 CREATE TYPE dbo."usp_getclientinvoiceline_tonnedestroyed_row" AS ("certificatenotext" text, "clientinvoiceid" integer, "clientprice" numeric, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_tonnedestroyed"("clientinvoiceid" integer DEFAULT NULL)
@@ -2271,30 +2234,6 @@ RETURNS SETOF dbo."usp_getclientinvoicesummaryline_fulllist_row" LANGUAGE sql ST
     ORDER BY t."clientinvoicesummarylineid"
 $$;
 
--- Silos/ClientInvoiceSummaryLine_PendingList
-CREATE TYPE dbo."usp_getclientinvoicesummaryline_pendinglist_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientinvoicelinestatusname" text, "clientname" text, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "salesorderid" integer, "salesorderno" integer, "totalpriceexcvat" numeric, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getclientinvoicesummaryline_pendinglist"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicesummaryline_pendinglist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           t."clientinvoicegroupid",
-           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
-           t."clientinvoicelinestatusname",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."hazardousbatteryconsignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."salesorderid",
-           t."salesorderno",
-           t."totalpriceexcvat",
-           t."trafficlightid"
-    FROM dbo."clientinvoicesummaryline" t
-    ORDER BY t."clientinvoicesummarylineid"
-$$;
-
 -- Silos/ClientInvoiceSummaryLine_SimpleList
 CREATE TYPE dbo."usp_getclientinvoicesummaryline_simplelist_row" AS ("clientinvoicesummarylineid" integer, "clientinvoicesummarylinetext" text);
 CREATE FUNCTION dbo."usp_getclientinvoicesummaryline_simplelist"("clientinvoiceid" integer DEFAULT NULL)
@@ -2423,26 +2362,6 @@ BEGIN
     DELETE FROM dbo."clientpriceitem" t WHERE t."clientpriceitemid" = $1;
 END $$;
 
--- Silos/ClientPriceItem_FuturePriceCount
-CREATE TYPE dbo."usp_getclientpriceitem_futurepricecount_row" AS ("assettypeid" integer, "clientid" integer, "fromdate" date, "futurepricewithdifferentfromdatecount" integer, "futurepricewithsamefromdatecount" integer, "invoicelinetypeid" integer, "nofuturepricecount" integer, "pricecount" integer);
-CREATE FUNCTION dbo."usp_getclientpriceitem_futurepricecount"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "fromdate" date DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientpriceitem_futurepricecount_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           t."clientid",
-           t."fromdate",
-           t."futurepricewithdifferentfromdatecount",
-           t."futurepricewithsamefromdatecount",
-           t."invoicelinetypeid",
-           t."nofuturepricecount",
-           t."pricecount"
-    FROM dbo."clientpriceitem" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-      AND ($2 IS NULL OR t."clientid" = $2)
-      AND ($3 IS NULL OR t."fromdate" = $3)
-      AND ($4 IS NULL OR t."invoicelinetypeid" = $4)
-    ORDER BY t."clientpriceitemid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientPriceReview
 -- ----------------------------------------------------------------------------------------------------
@@ -2481,46 +2400,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     DELETE FROM dbo."clientpricereview" t WHERE t."clientpricereviewid" = $1;
 END $$;
-
--- Silos/ClientPriceReview_FullList
-CREATE TYPE dbo."usp_getclientpricereview_fulllist_row" AS ("clientid" integer, "clientname" text, "clientpricereviewstatusname" text, "filterclientpricereviewstatusid" integer, "lastpricereviewdate" date, "nextpricereviewduedate" date, "trafficlightid" integer, "clientinvoicelinetypecount" integer, "clientpricecount" integer);
-CREATE FUNCTION dbo."usp_getclientpricereview_fulllist"("lastpricereviewfromdate" date DEFAULT NULL, "lastpricereviewtodate" date DEFAULT NULL, "nextpricereviewduefromdate" date DEFAULT NULL, "nextpricereviewduetodate" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "filterclientpricereviewstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientpricereview_fulllist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."clientpricereviewstatusname",
-           t."filterclientpricereviewstatusid",
-           t."lastpricereviewdate",
-           t."nextpricereviewduedate",
-           t."trafficlightid",
-           t."clientinvoicelinetypecount",
-           t."clientpricecount"
-    FROM dbo."clientpricereview" t
-    WHERE ($3 IS NULL OR t."nextpricereviewduedate" >= $3)
-      AND ($4 IS NULL OR t."nextpricereviewduedate"::date <= $4::date)
-      AND ($5 IS NULL OR t."clientid" = $5)
-    ORDER BY t."clientpricereviewid"
-$$;
-
--- Silos/ClientPriceReview_List
-CREATE TYPE dbo."usp_getclientpricereview_list_row" AS ("clientid" integer, "clientname" text, "clientpricereviewid" integer, "nextpricereviewduedate" date, "pricereviewdate" date, "pricereviewcompletedtext" text, "shortnotes" text);
-CREATE FUNCTION dbo."usp_getclientpricereview_list"("nextpricereviewduefromdate" date DEFAULT NULL, "nextpricereviewduetodate" date DEFAULT NULL, "pricereviewfromdate" date DEFAULT NULL, "pricereviewtodate" date DEFAULT NULL, "clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientpricereview_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."clientpricereviewid",
-           t."nextpricereviewduedate",
-           t."pricereviewdate",
-           t."pricereviewcompletedtext",
-           t."shortnotes"
-    FROM dbo."clientpricereview" t
-    WHERE ($1 IS NULL OR t."nextpricereviewduedate" >= $1)
-      AND ($2 IS NULL OR t."nextpricereviewduedate"::date <= $2::date)
-      AND ($3 IS NULL OR t."pricereviewdate" >= $3)
-      AND ($4 IS NULL OR t."pricereviewdate"::date <= $4::date)
-      AND ($5 IS NULL OR t."clientid" = $5)
-    ORDER BY t."clientpricereviewid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientPriceReviewStatus

@@ -417,8 +417,19 @@ BEGIN
     GROUP BY x.nominal;
 END $$;
 
--- Batch increment of the client's current price items (by type filters) from a date: each gets a new item of
--- the price raised by the amount and/or percent, and the old one ends the day before.
+-- Batch increment (ClientPriceItem.Editor) of the client's prices (by type filters) that have an item before the date:
+-- each gets a new item from that date of the price in force the day before raised by the amount and/or percent; its
+-- items from that date on are overwritten and the one before ends the day before.
+CREATE FUNCTION dbo.ClientPriceItem_Base(AssetTypeID integer, ClientID integer, FromDate date, InvoiceLineTypeID integer)
+RETURNS TABLE (clientpriceitemid integer, clientpriceid integer, hasfuture boolean, hassamedate boolean) LANGUAGE sql STABLE AS $$
+    SELECT DISTINCT ON (i.clientpriceid) i.clientpriceitemid, i.clientpriceid,
+           EXISTS (SELECT 1 FROM dbo.clientpriceitem f WHERE f.clientpriceid = i.clientpriceid AND f.fromdate > $3),
+           EXISTS (SELECT 1 FROM dbo.clientpriceitem f WHERE f.clientpriceid = i.clientpriceid AND f.fromdate = $3)
+    FROM dbo.clientpriceitem i JOIN dbo.clientprice p ON p.clientpriceid = i.clientpriceid
+    WHERE ($1 IS NULL OR p.assettypeid = $1) AND p.clientid = $2 AND ($4 IS NULL OR p.invoicelinetypeid = $4) AND i.fromdate < $3
+    ORDER BY i.clientpriceid, i.fromdate DESC, i.clientpriceitemid DESC
+$$;
+
 CREATE FUNCTION dbo.usp_ProcessClientPriceItem_Increment(AssetTypeID integer DEFAULT NULL, ClientID integer DEFAULT NULL,
         INOUT ClientPriceItemCount integer DEFAULT NULL, FromDate date DEFAULT NULL, IncrementAmt numeric DEFAULT NULL,
         IncrementPercent numeric DEFAULT NULL, InvoiceLineTypeID integer DEFAULT NULL)
@@ -429,11 +440,9 @@ BEGIN
     IF $4 IS NULL THEN
         RAISE EXCEPTION '*The date the new prices start from is required';
     END IF;
-    v_ids := array(SELECT DISTINCT ON (i.clientpriceid) i.clientpriceitemid
-                   FROM dbo.clientpriceitem i JOIN dbo.clientprice p ON p.clientpriceid = i.clientpriceid
-                   WHERE ($1 IS NULL OR p.assettypeid = $1) AND ($2 IS NULL OR p.clientid = $2)
-                     AND ($7 IS NULL OR p.invoicelinetypeid = $7) AND i.fromdate < $4 AND (i.todate IS NULL OR i.todate >= $4)
-                   ORDER BY i.clientpriceid, i.fromdate DESC);
+    v_ids := array(SELECT b.clientpriceitemid FROM dbo.ClientPriceItem_Base($1, $2, $4, $7) b);
+    DELETE FROM dbo.clientpriceitem f USING dbo.clientpriceitem i
+    WHERE i.clientpriceitemid = ANY (v_ids) AND f.clientpriceid = i.clientpriceid AND f.fromdate >= $4;
     INSERT INTO dbo.clientpriceitem (clientpriceid, clientid, invoicelinetypeid, assettypeid, assetmodelid, fromdate, markuppercent,
             clientprice, iscurrent, trafficlightid)
     SELECT i.clientpriceid, i.clientid, i.invoicelinetypeid, i.assettypeid, i.assetmodelid, $4, i.markuppercent,
@@ -442,6 +451,17 @@ BEGIN
     UPDATE dbo.clientpriceitem i SET todate = $4 - 1, iscurrent = ($4 > current_date) WHERE i.clientpriceitemid = ANY (v_ids);
     ClientPriceItemCount := cardinality(v_ids);
 END $$;
+
+-- The batch increment's warning counts: of the prices it would change, those with an item after the date, those with one
+-- on the date, and those with neither.
+CREATE TYPE dbo."usp_getclientpriceitem_futurepricecount_row" AS ("assettypeid" integer, "clientid" integer, "fromdate" date, "futurepricewithdifferentfromdatecount" integer, "futurepricewithsamefromdatecount" integer, "invoicelinetypeid" integer, "nofuturepricecount" integer, "pricecount" integer);
+CREATE FUNCTION dbo.usp_GetClientPriceItem_FuturePriceCount(AssetTypeID integer DEFAULT NULL, ClientID integer DEFAULT NULL,
+        FromDate date DEFAULT NULL, InvoiceLineTypeID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientpriceitem_futurepricecount_row" LANGUAGE sql STABLE AS $$
+    SELECT $1, $2, $3, count(*) FILTER (WHERE b.hasfuture)::int, count(*) FILTER (WHERE b.hassamedate AND NOT b.hasfuture)::int, $4,
+           count(*) FILTER (WHERE NOT b.hasfuture AND NOT b.hassamedate)::int, count(*)::int
+    FROM dbo.ClientPriceItem_Base($1, $2, $3, $4) b
+$$;
 
 -- Silos/ClientPrice_List (Client Prices): each client price with its item current at the Price At Date
 -- (FromDate), whose price the grid shows and edits; a price typed in is saved from that date (FROMDATE).

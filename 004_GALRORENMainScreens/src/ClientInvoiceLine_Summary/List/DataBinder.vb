@@ -71,7 +71,8 @@ Namespace ClientInvoiceLine_Summary.List
           '----------------------------------------------------------------------------------------------------
           'Add extra columns to the datatable before refreshing the grid
 
-          With GRID_DATA.CacheItem.Data
+          Dim gridData = GRID_DATA.CacheItem.Data
+          With gridData
 
             ' These columns must exist before the failed rows are copied back below. ItemArray
             ' copies values by position, so this column set and order must match the error table's
@@ -163,7 +164,7 @@ Namespace ClientInvoiceLine_Summary.List
           .Grid.ErrorData = Nothing
           ' ErrorData was cleared just before this call, so a later refresh will not merge the
           ' same failed rows in again.
-          .Grid.RefreshGrid(GRID_DATA.CacheItem.Data)
+          .Grid.RefreshGrid(gridData)
           ' This applies the grid's enabled state and the error button setting above, which only
           ' take effect here.
           .Grid.ControlPermissions.ApplyPermissionType()

@@ -198,7 +198,7 @@ Public Class DataBinder
 
                     ' Refresh Grid
                     ' Be sure to leave the flags and error columns added to the data - don't clone the table before updating or importing the grid
-                    .Grid.RefreshGrid(Grid_DATA.CacheItem.Data)
+                    .Grid.RefreshGrid(table)
 
                     ' Set design permissions type to editable as the data is now loaded
                     .Grid.ControlPermissions.DesignPermissionType = PermissionType.Editable
