@@ -2112,68 +2112,12 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ClientInvoiceQuery
-CREATE TYPE dbo."usp_getclientinvoicequery_row" AS ("clientinvoiceid" integer, "clientinvoicequeryid" integer, "queryclosedbyuid" integer, "queryclosednotes" text, "querynotes" text, "isclosed" boolean, "querybytext" text, "clientid" integer, "queryclosedbyuserdisplayname" text, "hasdebitorcreditline" boolean, "statementversionno" integer, "subitletext" text);
-CREATE FUNCTION dbo."usp_getclientinvoicequery"("clientinvoicequeryid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicequery_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoiceid",
-           t."clientinvoicequeryid",
-           t."queryclosedbyuid",
-           t."queryclosednotes",
-           t."querynotes",
-           t."isclosed",
-           t."querybytext",
-           t."clientid",
-           t."queryclosedbyuserdisplayname",
-           t."hasdebitorcreditline",
-           t."statementversionno",
-           t."subitletext"
-    FROM dbo."clientinvoicequery" t
-    WHERE ($1 IS NULL OR t."clientinvoicequeryid" = $1)
-    ORDER BY t."clientinvoicequeryid"
-$$;
-
--- Silos/ClientInvoiceQuery
-CREATE FUNCTION dbo."usp_saveclientinvoicequery"("clientinvoiceid" integer DEFAULT NULL, INOUT "clientinvoicequeryid" integer DEFAULT NULL, "queryclosedbyuid" integer DEFAULT NULL, "queryclosednotes" text DEFAULT NULL, "querynotes" text DEFAULT NULL, "querybytext" text DEFAULT NULL, "clientid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."clientinvoicequery" AS t ("clientinvoiceid", "queryclosedbyuid", "queryclosednotes", "querynotes", "querybytext", "clientid", "webuid") VALUES ($1, $3, $4, $5, $6, $7, $8) RETURNING t."clientinvoicequeryid" INTO "usp_saveclientinvoicequery"."clientinvoicequeryid";
-    ELSE
-        UPDATE dbo."clientinvoicequery" AS t SET "clientinvoiceid" = $1, "queryclosedbyuid" = $3, "queryclosednotes" = $4, "querynotes" = $5, "querybytext" = $6, "clientid" = $7, "webuid" = $8 WHERE t."clientinvoicequeryid" = $2;
-    END IF;
-END $$;
-
--- Silos/ClientInvoiceQuery
 CREATE FUNCTION dbo."usp_deleteclientinvoicequery"("clientinvoicequeryid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     DELETE FROM dbo."clientinvoicequery" t WHERE t."clientinvoicequeryid" = $1;
 END $$;
-
--- Silos/ClientInvoiceQuery_List
-CREATE TYPE dbo."usp_getclientinvoicequery_list_row" AS ("addeddatetime" timestamp, "clientinvoiceid" integer, "clientinvoicequeryid" integer, "querycloseddatetime" timestamp, "queryclosedshortnotes" text, "queryshortnotes" text, "clientinvoicequerystatusname" text, "querybytext" text, "trafficlightid" integer, "statementversionno" integer, "clientid" integer, "queryclosedbyuserdisplayname" text, "clientinvoicequeryfilecount" integer, "queryno" text);
-CREATE FUNCTION dbo."usp_getclientinvoicequery_list"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicequery_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addeddatetime",
-           t."clientinvoiceid",
-           t."clientinvoicequeryid",
-           t."querycloseddatetime",
-           t."queryclosedshortnotes",
-           t."queryshortnotes",
-           t."clientinvoicequerystatusname",
-           t."querybytext",
-           t."trafficlightid",
-           t."statementversionno",
-           t."clientid",
-           t."queryclosedbyuserdisplayname",
-           (SELECT count(*)::int FROM dbo."clientinvoicequeryfile" x WHERE x."clientinvoicequeryid" = t."clientinvoicequeryid"),
-           t."queryno"
-    FROM dbo."clientinvoicequery" t
-    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
-    ORDER BY t."clientinvoicequeryid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceQueryFile

@@ -69,7 +69,8 @@ BEGIN
     END LOOP;
 END $$;
 
--- An invoice's totals, summary lines and status from its rows (every invoice when NULL).
+-- An invoice's totals, summary lines and status from its rows (every invoice when NULL); an open query holds it at
+-- Statement Open Query, when its debit and credit lines may be changed.
 CREATE FUNCTION dbo.usp_ProcessClientInvoice_CalcTotals(ClientInvoiceID integer DEFAULT NULL, IsUpdated boolean DEFAULT NULL,
         IsOvernight boolean DEFAULT NULL, WebUID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -105,10 +106,11 @@ BEGIN
         hasclientinvoicecreditline = t.credits > 0, hasclientinvoicedebitline = t.debits > 0,
         isstatementpendingmissingprices = t.missing > 0 AND c.statementapprovedtext IS NULL AND NOT c.isstatementcancelled,
         isstatementpending = t.missing = 0 AND c.statementapprovedtext IS NULL AND NOT c.isstatementcancelled AND NOT c.isstatementconfirmed,
+        isstatementopenquery = s.id = 4,
         invoicestatusid = s.id, filterinvoicestatusid = s.id,
-        invoicestatusname = CASE s.id WHEN 1 THEN 'Statement Pending Missing Prices' WHEN 2 THEN 'Statement Pending'
+        invoicestatusname = CASE s.id WHEN 1 THEN 'Statement Pending Missing Prices' WHEN 2 THEN 'Statement Pending' WHEN 4 THEN 'Statement Open Query'
             WHEN 3 THEN 'Statement Confirmed' WHEN 7 THEN 'Statement Approved' WHEN 10 THEN 'Invoice Sent' ELSE 'Statement Cancelled' END,
-        trafficlightid = CASE s.id WHEN 1 THEN 3 WHEN 2 THEN 2 ELSE 1 END,
+        trafficlightid = CASE s.id WHEN 1 THEN 3 WHEN 2 THEN 2 WHEN 4 THEN 3 ELSE 1 END,
         invoiceref = coalesce(c.invoiceref, 'INV' || lpad(c.clientinvoiceid::text, 6, '0')),
         statementdate = coalesce(c.statementdate, current_date), statementversionno = coalesce(c.statementversionno, 1),
         fromdate = coalesce(t.fromdate, c.fromdate), todate = coalesce(t.todate, c.todate)
@@ -124,6 +126,8 @@ BEGIN
                                (SELECT max(l.processeddate) FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = c0.clientinvoiceid) AS todate) t
     CROSS JOIN LATERAL (SELECT CASE WHEN c0.isstatementcancelled THEN 13 WHEN coalesce(c0.isinvoicesent, false) THEN 10
                                     WHEN c0.statementapprovedtext IS NOT NULL THEN 7
+                                    WHEN EXISTS (SELECT 1 FROM dbo.clientinvoicequery q WHERE q.clientinvoiceid = c0.clientinvoiceid
+                                                 AND NOT q.isclosed) THEN 4
                                     WHEN c0.isstatementconfirmed THEN 3 WHEN t.missing > 0 THEN 1 ELSE 2 END AS id) s
     WHERE c.clientinvoiceid = c0.clientinvoiceid AND ($1 IS NULL OR c0.clientinvoiceid = $1);
 END $$;

@@ -113,3 +113,51 @@ RETURNS SETOF dbo."usp_getclientpricereview_list_row" LANGUAGE sql STABLE AS $$
       AND ($5 IS NULL OR t.clientid = $5)
     ORDER BY t.pricereviewdate DESC, t.clientpricereviewid DESC
 $$;
+
+-- Statement queries (ClientInvoiceQuery.Editor, the Queries tab): a query is open until it is saved with its closing
+-- notes or who closed it; the editor then recalculates the statement, whose status an open query holds at Statement Open
+-- Query. A query is not added to an approved or cancelled statement.
+CREATE FUNCTION dbo.usp_SaveClientInvoiceQuery(ClientInvoiceID integer DEFAULT NULL, INOUT ClientInvoiceQueryID integer DEFAULT NULL,
+        QueryClosedByUID integer DEFAULT NULL, QueryClosedNotes text DEFAULT NULL, QueryNotes text DEFAULT NULL,
+        QueryByText text DEFAULT NULL, ClientID integer DEFAULT NULL, WebUID integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        PERFORM dbo.ClientInvoice_CheckOpen($1);
+        INSERT INTO dbo.clientinvoicequery AS t (clientinvoiceid, clientid, querynotes, querybytext, webuid, addeddatetime, statementversionno)
+        SELECT $1, coalesce($7, c.clientid), $5, $6, $8, localtimestamp, c.statementversionno FROM dbo.clientinvoice c WHERE c.clientinvoiceid = $1
+        RETURNING t.clientinvoicequeryid INTO usp_SaveClientInvoiceQuery.ClientInvoiceQueryID;
+    ELSE
+        UPDATE dbo.clientinvoicequery t SET querynotes = $5, querybytext = $6 WHERE t.clientinvoicequeryid = $2;
+    END IF;
+    UPDATE dbo.clientinvoicequery t SET queryclosedbyuid = $3, queryclosednotes = $4, isclosed = true,
+        querycloseddatetime = coalesce(t.querycloseddatetime, localtimestamp),
+        queryclosedbyuserdisplayname = (SELECT u.displayname FROM dbo.dbuser u WHERE u.dbuserid = $3)
+    WHERE t.clientinvoicequeryid = usp_SaveClientInvoiceQuery.ClientInvoiceQueryID AND ($3 IS NOT NULL OR nullif(btrim($4), '') IS NOT NULL);
+END $$;
+
+CREATE TYPE dbo."usp_getclientinvoicequery_row" AS ("clientinvoiceid" integer, "clientinvoicequeryid" integer, "queryclosedbyuid" integer, "queryclosednotes" text, "querynotes" text, "isclosed" boolean, "querybytext" text, "clientid" integer, "queryclosedbyuserdisplayname" text, "hasdebitorcreditline" boolean, "statementversionno" integer, "subitletext" text);
+CREATE FUNCTION dbo.usp_GetClientInvoiceQuery(ClientInvoiceQueryID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicequery_row" LANGUAGE sql STABLE AS $$
+    SELECT t.clientinvoiceid, t.clientinvoicequeryid, t.queryclosedbyuid, t.queryclosednotes, t.querynotes, t.isclosed, t.querybytext,
+           t.clientid, t.queryclosedbyuserdisplayname,
+           EXISTS (SELECT 1 FROM dbo.clientinvoicedebitline d WHERE d.clientinvoiceid = t.clientinvoiceid)
+               OR EXISTS (SELECT 1 FROM dbo.clientinvoicecreditline d WHERE d.clientinvoiceid = t.clientinvoiceid),
+           t.statementversionno, (SELECT c.invoiceref FROM dbo.clientinvoice c WHERE c.clientinvoiceid = t.clientinvoiceid)
+    FROM dbo.clientinvoicequery t
+    WHERE ($1 IS NULL OR t.clientinvoicequeryid = $1)
+    ORDER BY t.clientinvoicequeryid
+$$;
+
+CREATE TYPE dbo."usp_getclientinvoicequery_list_row" AS ("addeddatetime" timestamp, "clientinvoiceid" integer, "clientinvoicequeryid" integer, "querycloseddatetime" timestamp, "queryclosedshortnotes" text, "queryshortnotes" text, "clientinvoicequerystatusname" text, "querybytext" text, "trafficlightid" integer, "statementversionno" integer, "clientid" integer, "queryclosedbyuserdisplayname" text, "clientinvoicequeryfilecount" integer, "queryno" text);
+CREATE FUNCTION dbo.usp_GetClientInvoiceQuery_List(ClientInvoiceID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoicequery_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t.addeddatetime, t.clientinvoiceid, t.clientinvoicequeryid, t.querycloseddatetime, left(t.queryclosednotes, 50),
+           left(t.querynotes, 50), CASE WHEN t.isclosed THEN 'Closed' ELSE 'Open' END, t.querybytext,
+           CASE WHEN t.isclosed THEN 1 ELSE 3 END, t.statementversionno, t.clientid, t.queryclosedbyuserdisplayname,
+           (SELECT count(*)::int FROM dbo.clientinvoicequeryfile x WHERE x.clientinvoicequeryid = t.clientinvoicequeryid),
+           (row_number() OVER (ORDER BY t.clientinvoicequeryid))::text
+    FROM dbo.clientinvoicequery t
+    WHERE t.clientinvoiceid = $1
+    ORDER BY t.clientinvoicequeryid
+$$;

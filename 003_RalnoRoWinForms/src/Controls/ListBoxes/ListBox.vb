@@ -13,6 +13,14 @@ Namespace Controls.ListBoxes
         Public Sub New()
             Controls.Add(TelerikListControl)
             Dock = DockStyle.Fill
+            ' Files dropped from the desktop land on the inner list: each path becomes an item, then the list's DragDrop is raised.
+            AddHandler TelerikListControl.ListControl.DragEnter, Sub(s, e) e.Effect = If(e.Data.GetDataPresent(DataFormats.FileDrop) AndAlso Not IsReadOnly, DragDropEffects.Copy, DragDropEffects.None)
+            AddHandler TelerikListControl.ListControl.DragDrop, Sub(s, e)
+                                                                     For Each filePath In CType(e.Data.GetData(DataFormats.FileDrop), String())
+                                                                         AddItem(filePath)
+                                                                     Next
+                                                                     OnDragDrop(e)
+                                                                 End Sub
         End Sub
 
         Friend Overrides ReadOnly Property TelerikControl As Telerik.WinControls.RadControl
@@ -46,6 +54,7 @@ Namespace Controls.ListBoxes
             End Get
             Set(value As Boolean)
                 TelerikListControl.AllowDrop = value
+                TelerikListControl.ListControl.AllowDrop = value
                 MyBase.AllowDrop = value
             End Set
         End Property
