@@ -103,4 +103,54 @@ Public Class InvoicingTests
     Assert.Equal("Activity client", activity.Field(Of String)("ConsignmentClientName"))
   End Sub
 
+  ''' <summary>
+  ''' Batch Update (ClientPriceItem.Editor): the warning counts a price with a later item, and the increment raises the price
+  ''' in force the day before and overwrites that later item.
+  ''' </summary>
+  <Fact>
+  Public Sub BatchIncrementRaisesThePriceBeforeTheDateAndOverwritesLaterItems()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Increment client")
+    Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
+    Assert.True(dal.ClientPriceItem.Save(10D, priceId, Nothing, Date.Today.AddDays(-60), Nothing, order.ClientID, 38, Nothing).Success)
+    Assert.True(dal.ClientPriceItem.Save(30D, priceId, Nothing, Date.Today.AddDays(10), Nothing, order.ClientID, 38, Nothing).Success)
+
+    Dim counts = dal.ClientPriceItem_FuturePriceCount.Get(Nothing, order.ClientID, Date.Today, Nothing).Data.Rows(0)
+    Assert.Equal({1, 0, 0, 1}, {"FuturePriceWithDifferentFromDateCount", "FuturePriceWithSameFromDateCount", "NoFuturePriceCount", "PriceCount"}.Select(Function(c) counts.Field(Of Integer)(c)))
+    Dim increment = dal.ClientPriceItem_Increment.Execute(ClientID:=order.ClientID, FromDate:=Date.Today, IncrementAmt:=2D, IncrementPercent:=10D)
+    Assert.True(increment.Success, increment.ErrorMessage)
+
+    dal.ExpireAllCache()
+    Dim later = dal.ClientPrice_List.Get(ClientID:=order.ClientID, FromDate:=Date.Today.AddDays(20)).Data.Rows(0)
+    Assert.Equal(13.2D, later.Field(Of Decimal)(Silos.ClientPrice_List.Fields.CLIENTPRICE))
+    Assert.Equal(Date.Today, later.Field(Of Date)(Silos.ClientPrice_List.Fields.CURRENTFROMDATE))
+  End Sub
+
+  ''' <summary>
+  ''' Client Statements: Invoiceable Activity sums the order's lines into one row; an open statement query holds the
+  ''' statement at Statement Open Query until it is saved with its resolution.
+  ''' </summary>
+  <Fact>
+  Public Sub ActivityIsSummedAndAnOpenQueryHoldsTheStatementUntilResolved()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Query client")
+    CheckIn(dal, order.SalesOrderID, "QRY-" & order.SalesOrderID, "QRY-1", "QRY-2")
+    Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
+    Assert.True(dal.ClientPriceItem.Save(7D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, 38, Nothing).Success)
+    Assert.True(dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing).Success)
+    Dim invoiceId = CInt(OrdersData.Scalar(_db, "SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID))
+    Dim activity = dal.ClientInvoiceLine_Summary.Get(ClientID:=order.ClientID).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal(2, activity.Field(Of Integer)("ItemQty"))
+    Assert.Equal(14D, activity.Field(Of Decimal)("TotalPriceExcVAT"))
+
+    Dim query = dal.ClientInvoiceQuery.Save(invoiceId, Nothing, Nothing, Nothing, "Price disputed", "Client", order.ClientID, Nothing)
+    Assert.True(query.Success, query.ErrorMessage)
+    Assert.True(dal.ClientInvoice_CalcTotals.Execute(invoiceId).Success)
+    Assert.Equal("Statement Open Query", Invoice(dal, invoiceId).Field(Of String)("InvoiceStatusName"))
+    Assert.True(dal.ClientInvoiceQuery.Save(invoiceId, CInt(query.ReturnValue), 1, "Price confirmed", "Price disputed", "Client", order.ClientID, Nothing).Success)
+    Assert.True(dal.ClientInvoice_CalcTotals.Execute(invoiceId).Success)
+    Assert.Equal("Statement Pending", Invoice(dal, invoiceId).Field(Of String)("InvoiceStatusName"))
+    Assert.Equal("Closed", dal.ClientInvoiceQuery_List.Get(invoiceId).Data.Rows(0).Field(Of String)("ClientInvoiceQueryStatusName"))
+  End Sub
+
 End Class

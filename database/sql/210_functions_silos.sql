@@ -1773,18 +1773,6 @@ RETURNS SETOF dbo."usp_getclientinvoicefile_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/ClientInvoiceFile
-CREATE FUNCTION dbo."usp_saveclientinvoicefile"(INOUT "clientinvoicefileid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL, "isclientvisible" boolean DEFAULT NULL, "isinvoice" boolean DEFAULT NULL, "isstatement" boolean DEFAULT NULL, "ispdffile" boolean DEFAULT NULL, "iscsvfile" boolean DEFAULT NULL, "isattachment" boolean DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."clientinvoicefile" AS t ("clientinvoiceid", "filerefid", "isclientvisible", "isinvoice", "isstatement", "ispdffile", "iscsvfile", "isattachment") VALUES ($2, $3, coalesce($4, false), coalesce($5, false), coalesce($6, false), coalesce($7, false), coalesce($8, false), coalesce($9, false)) RETURNING t."clientinvoicefileid" INTO "usp_saveclientinvoicefile"."clientinvoicefileid";
-    ELSE
-        UPDATE dbo."clientinvoicefile" AS t SET "clientinvoiceid" = $2, "filerefid" = $3, "isclientvisible" = coalesce($4, false), "isinvoice" = coalesce($5, false), "isstatement" = coalesce($6, false), "ispdffile" = coalesce($7, false), "iscsvfile" = coalesce($8, false), "isattachment" = coalesce($9, false) WHERE t."clientinvoicefileid" = $1;
-    END IF;
-END $$;
-
--- Silos/ClientInvoiceFile
 CREATE FUNCTION dbo."usp_deleteclientinvoicefile"("clientinvoicefileid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -2122,18 +2110,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceQueryFile
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientInvoiceQueryFile
-CREATE FUNCTION dbo."usp_saveclientinvoicequeryfile"(INOUT "clientinvoicequeryfileid" integer DEFAULT NULL, "clientinvoicequeryid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."clientinvoicequeryfile" AS t ("clientinvoicequeryid", "filerefid") VALUES ($2, $3) RETURNING t."clientinvoicequeryfileid" INTO "usp_saveclientinvoicequeryfile"."clientinvoicequeryfileid";
-    ELSE
-        UPDATE dbo."clientinvoicequeryfile" AS t SET "clientinvoicequeryid" = $2, "filerefid" = $3 WHERE t."clientinvoicequeryfileid" = $1;
-    END IF;
-END $$;
 
 -- Silos/ClientInvoiceQueryFile
 CREATE FUNCTION dbo."usp_deleteclientinvoicequeryfile"("clientinvoicequeryfileid" integer DEFAULT NULL)

@@ -161,3 +161,45 @@ RETURNS SETOF dbo."usp_getclientinvoicequery_list_row" LANGUAGE sql STABLE AS $$
     WHERE t.clientinvoiceid = $1
     ORDER BY t.clientinvoicequeryid
 $$;
+
+-- A statement's files (ClientInvoice_StatementApproved.Editor, the Files tab) and a query's files (ClientInvoiceQuery.Details):
+-- the file reference's name and sub type and when it was added are kept with the row for the lists.
+CREATE FUNCTION dbo.ClientInvoiceFile_Name(FileRefID integer)
+RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT f.filename || coalesce(f.fileextension, '') FROM dbo.fileref f WHERE f.filerefid = $1
+$$;
+
+CREATE FUNCTION dbo.usp_SaveClientInvoiceFile(INOUT ClientInvoiceFileID integer DEFAULT NULL, ClientInvoiceID integer DEFAULT NULL,
+        FileRefID integer DEFAULT NULL, IsClientVisible boolean DEFAULT NULL, IsInvoice boolean DEFAULT NULL, IsStatement boolean DEFAULT NULL,
+        IsPDFFile boolean DEFAULT NULL, IsCSVFile boolean DEFAULT NULL, IsAttachment boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo.clientinvoicefile AS t (clientinvoiceid, clientid, filerefid, isclientvisible, isinvoice, isstatement, ispdffile, iscsvfile,
+                isattachment, filereffullname, filerefname, filesubtypename, lastupdatedtext)
+        SELECT $2, c.clientid, $3, coalesce($4, false), coalesce($5, false), coalesce($6, false), coalesce($7, false), coalesce($8, false),
+               coalesce($9, false), dbo.ClientInvoiceFile_Name($3), dbo.ClientInvoiceFile_Name($3),
+               (SELECT f.filesubtypeadminname FROM dbo.fileref f WHERE f.filerefid = $3),
+               to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
+        FROM dbo.clientinvoice c WHERE c.clientinvoiceid = $2
+        RETURNING t.clientinvoicefileid INTO usp_SaveClientInvoiceFile.ClientInvoiceFileID;
+    ELSE
+        UPDATE dbo.clientinvoicefile t SET filerefid = $3, isclientvisible = coalesce($4, false), isinvoice = coalesce($5, false),
+            isstatement = coalesce($6, false), ispdffile = coalesce($7, false), iscsvfile = coalesce($8, false), isattachment = coalesce($9, false),
+            filereffullname = dbo.ClientInvoiceFile_Name($3), filerefname = dbo.ClientInvoiceFile_Name($3)
+        WHERE t.clientinvoicefileid = $1;
+    END IF;
+END $$;
+
+CREATE FUNCTION dbo.usp_SaveClientInvoiceQueryFile(INOUT ClientInvoiceQueryFileID integer DEFAULT NULL, ClientInvoiceQueryID integer DEFAULT NULL,
+        FileRefID integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo.clientinvoicequeryfile AS t (clientinvoicequeryid, filerefid, filereffullname, lastupdatedtext)
+        VALUES ($2, $3, dbo.ClientInvoiceFile_Name($3), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+        RETURNING t.clientinvoicequeryfileid INTO usp_SaveClientInvoiceQueryFile.ClientInvoiceQueryFileID;
+    ELSE
+        UPDATE dbo.clientinvoicequeryfile t SET filerefid = $3, filereffullname = dbo.ClientInvoiceFile_Name($3) WHERE t.clientinvoicequeryfileid = $1;
+    END IF;
+END $$;
