@@ -127,7 +127,7 @@ Public Class Configuration
         Me.ScreenTitle = "Add Invoice Group Invoice(s)"
 
         ' A "Client Invoices" permission of None stops here, before any screen parts are built.
-        If RalnoRo.WinForms.Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType("Client Invoices") = RalnoRo.WinForms.Security.PermissionType.None Then
+        If RalnoRo.WinForms.Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType("Client Invoices") = RalnoRo.WinForms.Security.PermissionType.AccessDenied Then
 
             Me.AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", "Client Invoices"),
                             "You do not have permission to access to this screen",

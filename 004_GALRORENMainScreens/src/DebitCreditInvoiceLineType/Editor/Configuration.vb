@@ -82,7 +82,7 @@ Public Class Configuration
 
     ' Access is governed by the "Client Invoices" security group. A permission of None exits
     ' before any screen part is built.
-    If WFSV.CurrentUser.SecurityContext.GetPermissionType("Client Invoices", False) = PermissionType.None Then
+    If WFSV.CurrentUser.SecurityContext.GetPermissionType("Client Invoices", False) = PermissionType.AccessDenied Then
       AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", "Client Invoices"), "You do not have permission to access to this screen", "Initialise")
       Exit Sub
     End If
