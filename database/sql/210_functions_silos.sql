@@ -3072,20 +3072,6 @@ RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_list_row" LANGUAGE sql STAB
     ORDER BY t."debitcreditinvoicelinetypeid"
 $$;
 
--- Silos/DebitCreditInvoiceLineType_SimpleList
-CREATE TYPE dbo."usp_getdebitcreditinvoicelinetype_simplelist_row" AS ("debitcreditinvoicelinetypeid" integer, "iscredit" boolean, "isdebit" boolean, "linetypename" text, "isncrrefreq" boolean);
-CREATE FUNCTION dbo."usp_getdebitcreditinvoicelinetype_simplelist"("debitcreditinvoicelinetypeid" integer DEFAULT NULL, "iscredit" boolean DEFAULT NULL, "isdebit" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."debitcreditinvoicelinetypeid",
-           t."iscredit",
-           t."isdebit",
-           t."linetypename",
-           t."isncrrefreq"
-    FROM dbo."debitcreditinvoicelinetype" t
-    WHERE ($1 IS NULL OR t."debitcreditinvoicelinetypeid" = $1)
-    ORDER BY t."debitcreditinvoicelinetypeid"
-$$;
-
 -- Silos/DebitCreditInvoiceLineType_SortOrder
 CREATE FUNCTION dbo."usp_savedebitcreditinvoicelinetype_sortorder"(INOUT "debitcreditinvoicelinetypeid" integer DEFAULT NULL, "sortorder" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$

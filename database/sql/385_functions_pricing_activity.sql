@@ -203,3 +203,16 @@ BEGIN
         UPDATE dbo.clientinvoicequeryfile t SET filerefid = $3, filereffullname = dbo.ClientInvoiceFile_Name($3) WHERE t.clientinvoicequeryfileid = $1;
     END IF;
 END $$;
+
+-- The debit and credit line editors' type drop-downs: a type of the Debit invoice type (5) is a debit one, of Credit (6) a
+-- credit one (002 Enums InvoiceType); each flag asked keeps only those.
+CREATE TYPE dbo."usp_getdebitcreditinvoicelinetype_simplelist_row" AS ("debitcreditinvoicelinetypeid" integer, "iscredit" boolean, "isdebit" boolean, "linetypename" text, "isncrrefreq" boolean);
+CREATE FUNCTION dbo.usp_GetDebitCreditInvoiceLineType_SimpleList(DebitCreditInvoiceLineTypeID integer DEFAULT NULL,
+        IsCredit boolean DEFAULT NULL, IsDebit boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t.debitcreditinvoicelinetypeid, t.invoicetypeid = 6, t.invoicetypeid = 5, t.linetypename, t.isncrrefreq
+    FROM dbo.debitcreditinvoicelinetype t
+    WHERE ($1 IS NULL OR t.debitcreditinvoicelinetypeid = $1)
+      AND (NOT coalesce($2, false) OR t.invoicetypeid = 6) AND (NOT coalesce($3, false) OR t.invoicetypeid = 5)
+    ORDER BY t.sortorder NULLS LAST, t.linetypename
+$$;
