@@ -2642,22 +2642,6 @@ RETURNS SETOF dbo."usp_getcontact_repatassetallownerrecipientlist_row" LANGUAGE 
     ORDER BY t."contactid"
 $$;
 
--- Silos/Contact_SimpleList
-CREATE TYPE dbo."usp_getcontact_simplelist_row" AS ("contactid" integer, "contactname" text, "isactive" boolean, "isstatementapprovalrecipient" boolean, "clientid" integer);
-CREATE FUNCTION dbo."usp_getcontact_simplelist"("isactive" boolean DEFAULT NULL, "isstatementapprovalrecipient" boolean DEFAULT NULL, "clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getcontact_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."contactid",
-           t."contactname",
-           t."isactive",
-           t."isstatementapprovalrecipient",
-           t."clientid"
-    FROM dbo."contact" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-      AND (NOT coalesce($2, false) OR t."isstatementapprovalrecipient")
-      AND ($3 IS NULL OR t."clientid" = $3)
-    ORDER BY t."contactid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ConveyorAsset
 -- ----------------------------------------------------------------------------------------------------

@@ -373,7 +373,7 @@ BEGIN
     END IF;
     UPDATE dbo.clientinvoice c SET approvalmethodid = $2, approvalnotes = $3, statementapprovedbycontactid = $4, webuid = $5,
         statementapprovedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
-        statementapprovedcontactname = (SELECT x.contactname FROM dbo.contact x WHERE x.contactid = $4)
+        statementapprovedcontactname = (SELECT coalesce(nullif(x.contactname, ''), concat_ws(' ', x.firstname, x.lastname)) FROM dbo.contact x WHERE x.contactid = $4)
     WHERE c.clientinvoiceid = $1;
     PERFORM dbo.usp_ProcessClientInvoice_CalcTotals($1);
 END $$;

@@ -12,6 +12,10 @@ FROM (VALUES (-2, 'All Not Complete'), (-1, 'All Not Cancelled'), (1, 'Statement
              (12, 'Invoice Confirmed'), (13, 'Statement Cancelled')) v (id, name)
 WHERE NOT EXISTS (SELECT 1 FROM dbo.clientinvoicestatus s WHERE s.invoicestatusid = v.id);
 
+-- Statement Approval's Approval Method (Silos/ApprovalMethod narrows its cached list by IsNotWeb): Web (3) is the client
+-- portal's own, Email (1) the e-mailed approval (002 Enums ApprovalMethod).
+UPDATE dbo.approvalmethod SET isnotweb = approvalmethodid <> 3, isemail = approvalmethodid = 1 WHERE approvalmethodid BETWEEN 1 AND 4;
+
 -- Invoiceable Activity: the client's activity lines processed in the period, one row per client, statement, date,
 -- line type, asset type, model, meter and hazard group, hazardous battery client and client price.
 CREATE TYPE dbo."usp_getclientinvoiceline_summary_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientprice" numeric, "clientpriceid" integer, "clientpriceref" text, "hasclientprice" boolean, "hasclientpriceorfutureprocesseddate" boolean, "hasnoclientprice" boolean, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "processeddate" date, "smartmetergroupid" integer, "smartmetergroupname" text, "trafficlightid" integer, "clientinvoiceid" integer, "markuppercent" numeric, "invoiceref" text, "totalpriceexcvat" numeric, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text);
@@ -215,4 +219,18 @@ RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_simplelist_row" LANGUAGE sq
     WHERE ($1 IS NULL OR t.debitcreditinvoicelinetypeid = $1)
       AND (NOT coalesce($2, false) OR t.invoicetypeid = 6) AND (NOT coalesce($3, false) OR t.invoicetypeid = 5)
     ORDER BY t.sortorder NULLS LAST, t.linetypename
+$$;
+
+-- Statement Approval's Approved By: the client's contacts by their name (first and last name where the contact has no
+-- name of its own).
+CREATE TYPE dbo."usp_getcontact_simplelist_row" AS ("contactid" integer, "contactname" text, "isactive" boolean, "isstatementapprovalrecipient" boolean, "clientid" integer);
+CREATE FUNCTION dbo.usp_GetContact_SimpleList(IsActive boolean DEFAULT NULL, IsStatementApprovalRecipient boolean DEFAULT NULL,
+        ClientID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getcontact_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t.contactid, coalesce(nullif(t.contactname, ''), concat_ws(' ', t.firstname, t.lastname)), t.isactive,
+           t.isstatementapprovalrecipient, t.clientid
+    FROM dbo.contact t
+    WHERE (NOT coalesce($1, false) OR t.isactive) AND (NOT coalesce($2, false) OR t.isstatementapprovalrecipient)
+      AND ($3 IS NULL OR t.clientid = $3)
+    ORDER BY 2
 $$;
