@@ -6,12 +6,15 @@
 -- (manual); its totals are the sum of its lines plus its debit lines less its credit lines, with VAT at the
 -- current VAT rate. 210_functions_silos.sql leaves these procedures to this file.
 
-INSERT INTO dbo.vatrate (fromdate, iscurrent, vatrate, trafficlightid)
-SELECT DATE '2011-01-04', true, 20, 1 WHERE NOT EXISTS (SELECT 1 FROM dbo.vatrate);
+INSERT INTO dbo.vatrate (fromdate, iscurrent, vatrate, trafficlightid, vattypeid)
+SELECT DATE '2011-01-04', true, 0.2, 1, 1 WHERE NOT EXISTS (SELECT 1 FROM dbo.vatrate);
+-- VAT Rates lists a rate under its VAT type (Standard) as a fraction (its column shows percent); an invoice keeps it in percent.
+UPDATE dbo.vatrate SET vattypeid = 1 WHERE vattypeid IS NULL;
+UPDATE dbo.vatrate SET vatrate = vatrate / 100 WHERE vatrate > 1;
 
 CREATE FUNCTION dbo.VatRate_Current()
 RETURNS numeric LANGUAGE sql STABLE AS $$
-    SELECT coalesce((SELECT v.vatrate FROM dbo.vatrate v WHERE v.fromdate <= current_date
+    SELECT 100 * coalesce((SELECT v.vatrate FROM dbo.vatrate v WHERE v.fromdate <= current_date
                      AND (v.todate IS NULL OR v.todate >= current_date) ORDER BY v.fromdate DESC LIMIT 1), 0)
 $$;
 
