@@ -1552,18 +1552,6 @@ RETURNS SETOF dbo."usp_getclientinvoicefile_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/ClientInvoiceFile
-CREATE FUNCTION dbo."usp_saveclientinvoicefile"(INOUT "clientinvoicefileid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL, "isclientvisible" boolean DEFAULT NULL, "isinvoice" boolean DEFAULT NULL, "isstatement" boolean DEFAULT NULL, "ispdffile" boolean DEFAULT NULL, "iscsvfile" boolean DEFAULT NULL, "isattachment" boolean DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."clientinvoicefile" AS t ("clientinvoiceid", "filerefid", "isclientvisible", "isinvoice", "isstatement", "ispdffile", "iscsvfile", "isattachment") VALUES ($2, $3, coalesce($4, false), coalesce($5, false), coalesce($6, false), coalesce($7, false), coalesce($8, false), coalesce($9, false)) RETURNING t."clientinvoicefileid" INTO "usp_saveclientinvoicefile"."clientinvoicefileid";
-    ELSE
-        UPDATE dbo."clientinvoicefile" AS t SET "clientinvoiceid" = $2, "filerefid" = $3, "isclientvisible" = coalesce($4, false), "isinvoice" = coalesce($5, false), "isstatement" = coalesce($6, false), "ispdffile" = coalesce($7, false), "iscsvfile" = coalesce($8, false), "isattachment" = coalesce($9, false) WHERE t."clientinvoicefileid" = $1;
-    END IF;
-END $$;
-
--- Silos/ClientInvoiceFile
 CREATE FUNCTION dbo."usp_deleteclientinvoicefile"("clientinvoicefileid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -1849,43 +1837,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_kgdestroyed_row" LANGUAGE sql STABLE
     ORDER BY t."clientinvoicelineid"
 $$;
 
--- Silos/ClientInvoiceLine_Summary
-CREATE TYPE dbo."usp_getclientinvoiceline_summary_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientprice" numeric, "clientpriceid" integer, "clientpriceref" text, "hasclientprice" boolean, "hasclientpriceorfutureprocesseddate" boolean, "hasnoclientprice" boolean, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "processeddate" date, "smartmetergroupid" integer, "smartmetergroupname" text, "trafficlightid" integer, "clientinvoiceid" integer, "markuppercent" numeric, "invoiceref" text, "totalpriceexcvat" numeric, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text);
-CREATE FUNCTION dbo."usp_getclientinvoiceline_summary"("processedfromdate" date DEFAULT NULL, "processedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, "hasclientprice" boolean DEFAULT NULL, "hasnoclientprice" boolean DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoiceline_summary_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."clientprice",
-           t."clientpriceid",
-           t."clientpriceref",
-           t."hasclientprice",
-           t."hasclientpriceorfutureprocesseddate",
-           t."hasnoclientprice",
-           t."hazardgroupid",
-           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."processeddate",
-           t."smartmetergroupid",
-           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
-           t."trafficlightid",
-           t."clientinvoiceid",
-           t."markuppercent",
-           t."invoiceref",
-           t."totalpriceexcvat",
-           t."hazardousbatteryconsignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
-           t."clientinvoicelinestatusname"
-    FROM dbo."clientinvoiceline" t
-    WHERE ($12 IS NULL OR t."clientinvoiceid" = $12)
-    ORDER BY t."clientinvoicelineid"
-$$;
-
 -- Silos/ClientInvoiceLine_TonneDestroyed
 CREATE TYPE dbo."usp_getclientinvoiceline_tonnedestroyed_row" AS ("certificatenotext" text, "clientinvoiceid" integer, "clientprice" numeric, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_tonnedestroyed"("clientinvoiceid" integer DEFAULT NULL)
@@ -1928,39 +1879,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ClientInvoiceQuery
-CREATE TYPE dbo."usp_getclientinvoicequery_row" AS ("clientinvoiceid" integer, "clientinvoicequeryid" integer, "queryclosedbyuid" integer, "queryclosednotes" text, "querynotes" text, "isclosed" boolean, "querybytext" text, "clientid" integer, "queryclosedbyuserdisplayname" text, "hasdebitorcreditline" boolean, "statementversionno" integer, "subitletext" text);
-CREATE FUNCTION dbo."usp_getclientinvoicequery"("clientinvoicequeryid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicequery_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoiceid",
-           t."clientinvoicequeryid",
-           t."queryclosedbyuid",
-           t."queryclosednotes",
-           t."querynotes",
-           t."isclosed",
-           t."querybytext",
-           t."clientid",
-           t."queryclosedbyuserdisplayname",
-           t."hasdebitorcreditline",
-           t."statementversionno",
-           t."subitletext"
-    FROM dbo."clientinvoicequery" t
-    WHERE ($1 IS NULL OR t."clientinvoicequeryid" = $1)
-    ORDER BY t."clientinvoicequeryid"
-$$;
-
--- Silos/ClientInvoiceQuery
-CREATE FUNCTION dbo."usp_saveclientinvoicequery"("clientinvoiceid" integer DEFAULT NULL, INOUT "clientinvoicequeryid" integer DEFAULT NULL, "queryclosedbyuid" integer DEFAULT NULL, "queryclosednotes" text DEFAULT NULL, "querynotes" text DEFAULT NULL, "querybytext" text DEFAULT NULL, "clientid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."clientinvoicequery" AS t ("clientinvoiceid", "queryclosedbyuid", "queryclosednotes", "querynotes", "querybytext", "clientid", "webuid") VALUES ($1, $3, $4, $5, $6, $7, $8) RETURNING t."clientinvoicequeryid" INTO "usp_saveclientinvoicequery"."clientinvoicequeryid";
-    ELSE
-        UPDATE dbo."clientinvoicequery" AS t SET "clientinvoiceid" = $1, "queryclosedbyuid" = $3, "queryclosednotes" = $4, "querynotes" = $5, "querybytext" = $6, "clientid" = $7, "webuid" = $8 WHERE t."clientinvoicequeryid" = $2;
-    END IF;
-END $$;
-
--- Silos/ClientInvoiceQuery
 CREATE FUNCTION dbo."usp_deleteclientinvoicequery"("clientinvoicequeryid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -1968,44 +1886,9 @@ BEGIN
     DELETE FROM dbo."clientinvoicequery" t WHERE t."clientinvoicequeryid" = $1;
 END $$;
 
--- Silos/ClientInvoiceQuery_List
-CREATE TYPE dbo."usp_getclientinvoicequery_list_row" AS ("addeddatetime" timestamp, "clientinvoiceid" integer, "clientinvoicequeryid" integer, "querycloseddatetime" timestamp, "queryclosedshortnotes" text, "queryshortnotes" text, "clientinvoicequerystatusname" text, "querybytext" text, "trafficlightid" integer, "statementversionno" integer, "clientid" integer, "queryclosedbyuserdisplayname" text, "clientinvoicequeryfilecount" integer, "queryno" text);
-CREATE FUNCTION dbo."usp_getclientinvoicequery_list"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicequery_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addeddatetime",
-           t."clientinvoiceid",
-           t."clientinvoicequeryid",
-           t."querycloseddatetime",
-           t."queryclosedshortnotes",
-           t."queryshortnotes",
-           t."clientinvoicequerystatusname",
-           t."querybytext",
-           t."trafficlightid",
-           t."statementversionno",
-           t."clientid",
-           t."queryclosedbyuserdisplayname",
-           (SELECT count(*)::int FROM dbo."clientinvoicequeryfile" x WHERE x."clientinvoicequeryid" = t."clientinvoicequeryid"),
-           t."queryno"
-    FROM dbo."clientinvoicequery" t
-    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
-    ORDER BY t."clientinvoicequeryid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceQueryFile
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientInvoiceQueryFile
-CREATE FUNCTION dbo."usp_saveclientinvoicequeryfile"(INOUT "clientinvoicequeryfileid" integer DEFAULT NULL, "clientinvoicequeryid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."clientinvoicequeryfile" AS t ("clientinvoicequeryid", "filerefid") VALUES ($2, $3) RETURNING t."clientinvoicequeryfileid" INTO "usp_saveclientinvoicequeryfile"."clientinvoicequeryfileid";
-    ELSE
-        UPDATE dbo."clientinvoicequeryfile" AS t SET "clientinvoicequeryid" = $2, "filerefid" = $3 WHERE t."clientinvoicequeryfileid" = $1;
-    END IF;
-END $$;
 
 -- Silos/ClientInvoiceQueryFile
 CREATE FUNCTION dbo."usp_deleteclientinvoicequeryfile"("clientinvoicequeryfileid" integer DEFAULT NULL)
@@ -2046,30 +1929,6 @@ RETURNS SETOF dbo."usp_getclientinvoicesummaryline_fulllist_row" LANGUAGE sql ST
            t."itemprice",
            t."itemqty",
            t."totalpriceexcvat"
-    FROM dbo."clientinvoicesummaryline" t
-    ORDER BY t."clientinvoicesummarylineid"
-$$;
-
--- Silos/ClientInvoiceSummaryLine_PendingList
-CREATE TYPE dbo."usp_getclientinvoicesummaryline_pendinglist_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientinvoicelinestatusname" text, "clientname" text, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "salesorderid" integer, "salesorderno" integer, "totalpriceexcvat" numeric, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getclientinvoicesummaryline_pendinglist"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicesummaryline_pendinglist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           t."clientinvoicegroupid",
-           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
-           t."clientinvoicelinestatusname",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."hazardousbatteryconsignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."hazardousbatteryconsignmentclientid"),
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."salesorderid",
-           t."salesorderno",
-           t."totalpriceexcvat",
-           t."trafficlightid"
     FROM dbo."clientinvoicesummaryline" t
     ORDER BY t."clientinvoicesummarylineid"
 $$;
@@ -2202,26 +2061,6 @@ BEGIN
     DELETE FROM dbo."clientpriceitem" t WHERE t."clientpriceitemid" = $1;
 END $$;
 
--- Silos/ClientPriceItem_FuturePriceCount
-CREATE TYPE dbo."usp_getclientpriceitem_futurepricecount_row" AS ("assettypeid" integer, "clientid" integer, "fromdate" date, "futurepricewithdifferentfromdatecount" integer, "futurepricewithsamefromdatecount" integer, "invoicelinetypeid" integer, "nofuturepricecount" integer, "pricecount" integer);
-CREATE FUNCTION dbo."usp_getclientpriceitem_futurepricecount"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "fromdate" date DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientpriceitem_futurepricecount_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           t."clientid",
-           t."fromdate",
-           t."futurepricewithdifferentfromdatecount",
-           t."futurepricewithsamefromdatecount",
-           t."invoicelinetypeid",
-           t."nofuturepricecount",
-           t."pricecount"
-    FROM dbo."clientpriceitem" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-      AND ($2 IS NULL OR t."clientid" = $2)
-      AND ($3 IS NULL OR t."fromdate" = $3)
-      AND ($4 IS NULL OR t."invoicelinetypeid" = $4)
-    ORDER BY t."clientpriceitemid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientPriceReview
 -- ----------------------------------------------------------------------------------------------------
@@ -2260,46 +2099,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     DELETE FROM dbo."clientpricereview" t WHERE t."clientpricereviewid" = $1;
 END $$;
-
--- Silos/ClientPriceReview_FullList
-CREATE TYPE dbo."usp_getclientpricereview_fulllist_row" AS ("clientid" integer, "clientname" text, "clientpricereviewstatusname" text, "filterclientpricereviewstatusid" integer, "lastpricereviewdate" date, "nextpricereviewduedate" date, "trafficlightid" integer, "clientinvoicelinetypecount" integer, "clientpricecount" integer);
-CREATE FUNCTION dbo."usp_getclientpricereview_fulllist"("lastpricereviewfromdate" date DEFAULT NULL, "lastpricereviewtodate" date DEFAULT NULL, "nextpricereviewduefromdate" date DEFAULT NULL, "nextpricereviewduetodate" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "filterclientpricereviewstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientpricereview_fulllist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."clientpricereviewstatusname",
-           t."filterclientpricereviewstatusid",
-           t."lastpricereviewdate",
-           t."nextpricereviewduedate",
-           t."trafficlightid",
-           t."clientinvoicelinetypecount",
-           t."clientpricecount"
-    FROM dbo."clientpricereview" t
-    WHERE ($3 IS NULL OR t."nextpricereviewduedate" >= $3)
-      AND ($4 IS NULL OR t."nextpricereviewduedate"::date <= $4::date)
-      AND ($5 IS NULL OR t."clientid" = $5)
-    ORDER BY t."clientpricereviewid"
-$$;
-
--- Silos/ClientPriceReview_List
-CREATE TYPE dbo."usp_getclientpricereview_list_row" AS ("clientid" integer, "clientname" text, "clientpricereviewid" integer, "nextpricereviewduedate" date, "pricereviewdate" date, "pricereviewcompletedtext" text, "shortnotes" text);
-CREATE FUNCTION dbo."usp_getclientpricereview_list"("nextpricereviewduefromdate" date DEFAULT NULL, "nextpricereviewduetodate" date DEFAULT NULL, "pricereviewfromdate" date DEFAULT NULL, "pricereviewtodate" date DEFAULT NULL, "clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientpricereview_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."clientpricereviewid",
-           t."nextpricereviewduedate",
-           t."pricereviewdate",
-           t."pricereviewcompletedtext",
-           t."shortnotes"
-    FROM dbo."clientpricereview" t
-    WHERE ($1 IS NULL OR t."nextpricereviewduedate" >= $1)
-      AND ($2 IS NULL OR t."nextpricereviewduedate"::date <= $2::date)
-      AND ($3 IS NULL OR t."pricereviewdate" >= $3)
-      AND ($4 IS NULL OR t."pricereviewdate"::date <= $4::date)
-      AND ($5 IS NULL OR t."clientid" = $5)
-    ORDER BY t."clientpricereviewid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientPriceReviewStatus
@@ -2610,22 +2409,6 @@ RETURNS SETOF dbo."usp_getcontact_list_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/Contact_RepatAssetAllOwnerRecipientList
-
--- Silos/Contact_SimpleList
-CREATE TYPE dbo."usp_getcontact_simplelist_row" AS ("contactid" integer, "contactname" text, "isactive" boolean, "isstatementapprovalrecipient" boolean, "clientid" integer);
-CREATE FUNCTION dbo."usp_getcontact_simplelist"("isactive" boolean DEFAULT NULL, "isstatementapprovalrecipient" boolean DEFAULT NULL, "clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getcontact_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."contactid",
-           t."contactname",
-           t."isactive",
-           t."isstatementapprovalrecipient",
-           t."clientid"
-    FROM dbo."contact" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-      AND (NOT coalesce($2, false) OR t."isstatementapprovalrecipient")
-      AND ($3 IS NULL OR t."clientid" = $3)
-    ORDER BY t."contactid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ConveyorAsset
@@ -2985,20 +2768,6 @@ RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_list_row" LANGUAGE sql STAB
            t."lastupdateddatetime"
     FROM dbo."debitcreditinvoicelinetype" t
     WHERE ($1 IS NULL OR t."invoicetypeid" = $1)
-    ORDER BY t."debitcreditinvoicelinetypeid"
-$$;
-
--- Silos/DebitCreditInvoiceLineType_SimpleList
-CREATE TYPE dbo."usp_getdebitcreditinvoicelinetype_simplelist_row" AS ("debitcreditinvoicelinetypeid" integer, "iscredit" boolean, "isdebit" boolean, "linetypename" text, "isncrrefreq" boolean);
-CREATE FUNCTION dbo."usp_getdebitcreditinvoicelinetype_simplelist"("debitcreditinvoicelinetypeid" integer DEFAULT NULL, "iscredit" boolean DEFAULT NULL, "isdebit" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."debitcreditinvoicelinetypeid",
-           t."iscredit",
-           t."isdebit",
-           t."linetypename",
-           t."isncrrefreq"
-    FROM dbo."debitcreditinvoicelinetype" t
-    WHERE ($1 IS NULL OR t."debitcreditinvoicelinetypeid" = $1)
     ORDER BY t."debitcreditinvoicelinetypeid"
 $$;
 

@@ -6,12 +6,15 @@
 -- (manual); its totals are the sum of its lines plus its debit lines less its credit lines, with VAT at the
 -- current VAT rate. 210_functions_silos.sql leaves these procedures to this file.
 
-INSERT INTO dbo.vatrate (fromdate, iscurrent, vatrate, trafficlightid)
-SELECT DATE '2011-01-04', true, 20, 1 WHERE NOT EXISTS (SELECT 1 FROM dbo.vatrate);
+INSERT INTO dbo.vatrate (fromdate, iscurrent, vatrate, trafficlightid, vattypeid)
+SELECT DATE '2011-01-04', true, 0.2, 1, 1 WHERE NOT EXISTS (SELECT 1 FROM dbo.vatrate);
+-- VAT Rates lists a rate under its VAT type (Standard) as a fraction (its column shows percent); an invoice keeps it in percent.
+UPDATE dbo.vatrate SET vattypeid = 1 WHERE vattypeid IS NULL;
+UPDATE dbo.vatrate SET vatrate = vatrate / 100 WHERE vatrate > 1;
 
 CREATE FUNCTION dbo.VatRate_Current()
 RETURNS numeric LANGUAGE sql STABLE AS $$
-    SELECT coalesce((SELECT v.vatrate FROM dbo.vatrate v WHERE v.fromdate <= current_date
+    SELECT 100 * coalesce((SELECT v.vatrate FROM dbo.vatrate v WHERE v.fromdate <= current_date
                      AND (v.todate IS NULL OR v.todate >= current_date) ORDER BY v.fromdate DESC LIMIT 1), 0)
 $$;
 
@@ -69,7 +72,8 @@ BEGIN
     END LOOP;
 END $$;
 
--- An invoice's totals, summary lines and status from its rows (every invoice when NULL).
+-- An invoice's totals, summary lines and status from its rows (every invoice when NULL); an open query holds it at
+-- Statement Open Query, when its debit and credit lines may be changed.
 CREATE FUNCTION dbo.usp_ProcessClientInvoice_CalcTotals(ClientInvoiceID integer DEFAULT NULL, IsUpdated boolean DEFAULT NULL,
         IsOvernight boolean DEFAULT NULL, WebUID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -105,10 +109,11 @@ BEGIN
         hasclientinvoicecreditline = t.credits > 0, hasclientinvoicedebitline = t.debits > 0,
         isstatementpendingmissingprices = t.missing > 0 AND c.statementapprovedtext IS NULL AND NOT c.isstatementcancelled,
         isstatementpending = t.missing = 0 AND c.statementapprovedtext IS NULL AND NOT c.isstatementcancelled AND NOT c.isstatementconfirmed,
+        isstatementopenquery = s.id = 4,
         invoicestatusid = s.id, filterinvoicestatusid = s.id,
-        invoicestatusname = CASE s.id WHEN 1 THEN 'Statement Pending Missing Prices' WHEN 2 THEN 'Statement Pending'
+        invoicestatusname = CASE s.id WHEN 1 THEN 'Statement Pending Missing Prices' WHEN 2 THEN 'Statement Pending' WHEN 4 THEN 'Statement Open Query'
             WHEN 3 THEN 'Statement Confirmed' WHEN 7 THEN 'Statement Approved' WHEN 10 THEN 'Invoice Sent' ELSE 'Statement Cancelled' END,
-        trafficlightid = CASE s.id WHEN 1 THEN 3 WHEN 2 THEN 2 ELSE 1 END,
+        trafficlightid = CASE s.id WHEN 1 THEN 3 WHEN 2 THEN 2 WHEN 4 THEN 3 ELSE 1 END,
         invoiceref = coalesce(c.invoiceref, 'INV' || lpad(c.clientinvoiceid::text, 6, '0')),
         statementdate = coalesce(c.statementdate, current_date), statementversionno = coalesce(c.statementversionno, 1),
         fromdate = coalesce(t.fromdate, c.fromdate), todate = coalesce(t.todate, c.todate)
@@ -124,6 +129,8 @@ BEGIN
                                (SELECT max(l.processeddate) FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = c0.clientinvoiceid) AS todate) t
     CROSS JOIN LATERAL (SELECT CASE WHEN c0.isstatementcancelled THEN 13 WHEN coalesce(c0.isinvoicesent, false) THEN 10
                                     WHEN c0.statementapprovedtext IS NOT NULL THEN 7
+                                    WHEN EXISTS (SELECT 1 FROM dbo.clientinvoicequery q WHERE q.clientinvoiceid = c0.clientinvoiceid
+                                                 AND NOT q.isclosed) THEN 4
                                     WHEN c0.isstatementconfirmed THEN 3 WHEN t.missing > 0 THEN 1 ELSE 2 END AS id) s
     WHERE c.clientinvoiceid = c0.clientinvoiceid AND ($1 IS NULL OR c0.clientinvoiceid = $1);
 END $$;
@@ -369,7 +376,7 @@ BEGIN
     END IF;
     UPDATE dbo.clientinvoice c SET approvalmethodid = $2, approvalnotes = $3, statementapprovedbycontactid = $4, webuid = $5,
         statementapprovedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
-        statementapprovedcontactname = (SELECT x.contactname FROM dbo.contact x WHERE x.contactid = $4)
+        statementapprovedcontactname = (SELECT coalesce(nullif(x.contactname, ''), concat_ws(' ', x.firstname, x.lastname)) FROM dbo.contact x WHERE x.contactid = $4)
     WHERE c.clientinvoiceid = $1;
     PERFORM dbo.usp_ProcessClientInvoice_CalcTotals($1);
 END $$;
@@ -417,8 +424,19 @@ BEGIN
     GROUP BY x.nominal;
 END $$;
 
--- Batch increment of the client's current price items (by type filters) from a date: each gets a new item of
--- the price raised by the amount and/or percent, and the old one ends the day before.
+-- Batch increment (ClientPriceItem.Editor) of the client's prices (by type filters) that have an item before the date:
+-- each gets a new item from that date of the price in force the day before raised by the amount and/or percent; its
+-- items from that date on are overwritten and the one before ends the day before.
+CREATE FUNCTION dbo.ClientPriceItem_Base(AssetTypeID integer, ClientID integer, FromDate date, InvoiceLineTypeID integer)
+RETURNS TABLE (clientpriceitemid integer, clientpriceid integer, hasfuture boolean, hassamedate boolean) LANGUAGE sql STABLE AS $$
+    SELECT DISTINCT ON (i.clientpriceid) i.clientpriceitemid, i.clientpriceid,
+           EXISTS (SELECT 1 FROM dbo.clientpriceitem f WHERE f.clientpriceid = i.clientpriceid AND f.fromdate > $3),
+           EXISTS (SELECT 1 FROM dbo.clientpriceitem f WHERE f.clientpriceid = i.clientpriceid AND f.fromdate = $3)
+    FROM dbo.clientpriceitem i JOIN dbo.clientprice p ON p.clientpriceid = i.clientpriceid
+    WHERE ($1 IS NULL OR p.assettypeid = $1) AND p.clientid = $2 AND ($4 IS NULL OR p.invoicelinetypeid = $4) AND i.fromdate < $3
+    ORDER BY i.clientpriceid, i.fromdate DESC, i.clientpriceitemid DESC
+$$;
+
 CREATE FUNCTION dbo.usp_ProcessClientPriceItem_Increment(AssetTypeID integer DEFAULT NULL, ClientID integer DEFAULT NULL,
         INOUT ClientPriceItemCount integer DEFAULT NULL, FromDate date DEFAULT NULL, IncrementAmt numeric DEFAULT NULL,
         IncrementPercent numeric DEFAULT NULL, InvoiceLineTypeID integer DEFAULT NULL)
@@ -429,11 +447,9 @@ BEGIN
     IF $4 IS NULL THEN
         RAISE EXCEPTION '*The date the new prices start from is required';
     END IF;
-    v_ids := array(SELECT DISTINCT ON (i.clientpriceid) i.clientpriceitemid
-                   FROM dbo.clientpriceitem i JOIN dbo.clientprice p ON p.clientpriceid = i.clientpriceid
-                   WHERE ($1 IS NULL OR p.assettypeid = $1) AND ($2 IS NULL OR p.clientid = $2)
-                     AND ($7 IS NULL OR p.invoicelinetypeid = $7) AND i.fromdate < $4 AND (i.todate IS NULL OR i.todate >= $4)
-                   ORDER BY i.clientpriceid, i.fromdate DESC);
+    v_ids := array(SELECT b.clientpriceitemid FROM dbo.ClientPriceItem_Base($1, $2, $4, $7) b);
+    DELETE FROM dbo.clientpriceitem f USING dbo.clientpriceitem i
+    WHERE i.clientpriceitemid = ANY (v_ids) AND f.clientpriceid = i.clientpriceid AND f.fromdate >= $4;
     INSERT INTO dbo.clientpriceitem (clientpriceid, clientid, invoicelinetypeid, assettypeid, assetmodelid, fromdate, markuppercent,
             clientprice, iscurrent, trafficlightid)
     SELECT i.clientpriceid, i.clientid, i.invoicelinetypeid, i.assettypeid, i.assetmodelid, $4, i.markuppercent,
@@ -442,6 +458,17 @@ BEGIN
     UPDATE dbo.clientpriceitem i SET todate = $4 - 1, iscurrent = ($4 > current_date) WHERE i.clientpriceitemid = ANY (v_ids);
     ClientPriceItemCount := cardinality(v_ids);
 END $$;
+
+-- The batch increment's warning counts: of the prices it would change, those with an item after the date, those with one
+-- on the date, and those with neither.
+CREATE TYPE dbo."usp_getclientpriceitem_futurepricecount_row" AS ("assettypeid" integer, "clientid" integer, "fromdate" date, "futurepricewithdifferentfromdatecount" integer, "futurepricewithsamefromdatecount" integer, "invoicelinetypeid" integer, "nofuturepricecount" integer, "pricecount" integer);
+CREATE FUNCTION dbo.usp_GetClientPriceItem_FuturePriceCount(AssetTypeID integer DEFAULT NULL, ClientID integer DEFAULT NULL,
+        FromDate date DEFAULT NULL, InvoiceLineTypeID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientpriceitem_futurepricecount_row" LANGUAGE sql STABLE AS $$
+    SELECT $1, $2, $3, count(*) FILTER (WHERE b.hasfuture)::int, count(*) FILTER (WHERE b.hassamedate AND NOT b.hasfuture)::int, $4,
+           count(*) FILTER (WHERE NOT b.hasfuture AND NOT b.hassamedate)::int, count(*)::int
+    FROM dbo.ClientPriceItem_Base($1, $2, $3, $4) b
+$$;
 
 -- Silos/ClientPrice_List (Client Prices): each client price with its item current at the Price At Date
 -- (FromDate), whose price the grid shows and edits; a price typed in is saved from that date (FROMDATE).
