@@ -132,6 +132,20 @@ Public Class WinFormsTests
     End Sub
 
     <Fact>
+    Public Sub DecimalTypedIntoANumericBoxKeepsItsPoint()
+        ' A decimal box (a debit line's price): "4", the decimal key, "5" is 4.5, the key moving into the mask's decimals.
+        Dim box As New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Decimal) With {.FormatString = "n2"}
+        Dim inner = box.Controls.Cast(Of System.Windows.Forms.Control)().Single().Controls.OfType(Of System.Windows.Forms.TextBox)().Single()
+        Dim raise = Sub(name As String, e As EventArgs) GetType(System.Windows.Forms.Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(inner, {e})
+        raise("OnGotFocus", EventArgs.Empty)
+        inner.SelectedText = "4"
+        raise("OnKeyDown", New System.Windows.Forms.KeyEventArgs(System.Windows.Forms.Keys.OemPeriod))
+        inner.SelectedText = "5"
+        raise("OnLeave", EventArgs.Empty)
+        Assert.Equal(4.5D, Convert.ToDecimal(box.Value))
+    End Sub
+
+    <Fact>
     Public Sub Configuration_KeepsFirstAbortReasonUntilCleared()
         Dim configuration As New TestConfiguration
         configuration.SetAbortAndClose(New InvalidOperationException("first"), Nothing, "id=1", "Could not load")

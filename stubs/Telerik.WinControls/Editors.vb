@@ -438,6 +438,16 @@ Namespace Telerik.WinControls.UI
             End Select
         End Sub
 
+        ''' <summary>A numeric mask shows its decimals while a number is typed, so the decimal key moves into them.</summary>
+        Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
+            If _maskType = MaskType.Numeric AndAlso (e.KeyCode = Keys.OemPeriod OrElse e.KeyCode = Keys.Decimal) AndAlso
+               Not Text.Contains(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator) Then
+                ParseText()
+                If _value IsNot Nothing Then ShowValue()
+            End If
+            MyBase.OnKeyDown(e)
+        End Sub
+
         ''' <summary>Reads the typed text back into the value.</summary>
         Private Sub ParseText()
             Dim current = Text.Trim()
