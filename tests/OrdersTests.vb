@@ -57,6 +57,16 @@ Public Class OrdersTests
     _db = db
   End Sub
 
+  ''' <summary>Client Details' Contacts grid names a contact saved by Contact.Editor by its first and last name.</summary>
+  <Fact>
+  Public Sub ContactSavedByItsEditorIsListedByName()
+    Dim dal = OpenDataLayer(_db)
+    Dim clientId = NewOrder(_db, "Contact client").ClientID
+    Assert.True(dal.Contact.Save(Nothing, clientId, Nothing, Nothing, "ann@example.com", Nothing, "Ann", True, True, "Smith", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, False, False, False).Success)
+    Dim row = dal.Contact_List.Get(clientId, False).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal("Ann Smith", row.Field(Of String)(GALROREN.Common.DAL.Silos.Contact_List.Fields.CONTACTNAME))
+  End Sub
+
   ''' <summary>
   ''' The consignment line import: the workbook's rows are bulk-copied and validated; a row of an unknown asset
   ''' type and a repeated serial number are invalid with their reasons, the valid rows are committed as the

@@ -194,3 +194,39 @@ RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."clientid" = $1)
     ORDER BY t."clientid"
 $$;
+
+-- Silos/Contact_List (Client Details' Contacts grid): a contact saved with no name of its own is named by its first and
+-- last name.
+CREATE TYPE dbo."usp_getcontact_list_row" AS ("addressid" integer, "clientid" integer, "contactid" integer, "department" text, "emailaddress" text, "faxno" text, "firstname" text, "isactive" boolean, "iskeycontact" boolean, "lastname" text, "mobilephone" text, "notes" text, "officephone" text, "position" text, "shortaddress" text, "titleid" integer, "contactname" text, "shortnotes" text, "isweee" boolean, "isrepatassetallownerrecipient" boolean, "isconsignmentsummaryrecipient" boolean, "isforeignassetrecipient" boolean, "isrepatassetsuggestedownerrecipient" boolean, "isinvoicerecipient" boolean, "isstatementapprovalrecipient" boolean);
+CREATE FUNCTION dbo."usp_getcontact_list"("clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+RETURNS SETOF dbo."usp_getcontact_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t."addressid",
+           t."clientid",
+           t."contactid",
+           t."department",
+           t."emailaddress",
+           t."faxno",
+           t."firstname",
+           t."isactive",
+           t."iskeycontact",
+           t."lastname",
+           t."mobilephone",
+           t."notes",
+           t."officephone",
+           t."position",
+           t."shortaddress",
+           t."titleid",
+           coalesce(t."contactname", nullif(concat_ws(' ', t."firstname", t."lastname"), '')),
+           t."shortnotes",
+           t."isweee",
+           t."isrepatassetallownerrecipient",
+           t."isconsignmentsummaryrecipient",
+           t."isforeignassetrecipient",
+           t."isrepatassetsuggestedownerrecipient",
+           t."isinvoicerecipient",
+           t."isstatementapprovalrecipient"
+    FROM dbo."contact" t
+    WHERE ($1 IS NULL OR t."clientid" = $1)
+      AND (NOT coalesce($2, false) OR t."isactive")
+    ORDER BY t."contactid"
+$$;
