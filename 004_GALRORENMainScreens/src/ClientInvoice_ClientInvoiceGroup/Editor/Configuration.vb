@@ -126,7 +126,7 @@ Public Class Configuration
         Me.ScreenName = "ClientInvoice_ClientInvoiceGroup.Editor"
         Me.ScreenTitle = "Add Invoice Group Invoice(s)"
 
-        ' A "Client Invoices" permission of None stops here, before any screen parts are built.
+        ' A "Client Invoices" permission of Access Denied stops here, before any screen parts are built.
         If RalnoRo.WinForms.Settings.WFSV.CurrentUser.SecurityContext.GetPermissionType("Client Invoices") = RalnoRo.WinForms.Security.PermissionType.AccessDenied Then
 
             Me.AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", "Client Invoices"),

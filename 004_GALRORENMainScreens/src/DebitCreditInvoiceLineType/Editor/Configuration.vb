@@ -80,7 +80,7 @@ Public Class Configuration
     ScreenName = "DebitCreditInvoiceLineType.Editor"
     ScreenTitle = "Debit & Credit Line Type"
 
-    ' Access is governed by the "Client Invoices" security group. A permission of None exits
+    ' Access is governed by the "Client Invoices" security group. A permission of Access Denied exits
     ' before any screen part is built.
     If WFSV.CurrentUser.SecurityContext.GetPermissionType("Client Invoices", False) = PermissionType.AccessDenied Then
       AccessDenied(String.Format("User has Access Denied permission for {0} Security Group", "Client Invoices"), "You do not have permission to access to this screen", "Initialise")
