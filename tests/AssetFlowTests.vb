@@ -199,13 +199,7 @@ Public Class AssetFlowScreensTests
   End Sub
 
   Private Function OpenDialog(Of TFields)(configurationType As Type, spawn As RalnoRo.WinForms.Interfaces.ISpawnParameters) As RalnoRo.WinForms.Layout.Screens.DialogForm
-    _form.BeginInvoke(New Action(Sub() RalnoRo.WinForms.Base.App.MainForm.OpenDialog(configurationType, spawn)))
-    Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
-    Ui.WaitUntil(Function()
-                   dialog = RalnoRo.WinForms.Base.App.MainForm.CurrentDialog
-                   Return dialog IsNot Nothing AndAlso TypeOf dialog.Configuration.Fields Is TFields AndAlso dialog.IsHandleCreated AndAlso Ui.OnUI(Of Boolean)(dialog, Function() dialog.Visible)
-                 End Function, configurationType.FullName)
-    Return dialog
+    Return Ui.OpenDialog(Of TFields)(_form, Sub() RalnoRo.WinForms.Base.App.MainForm.OpenDialog(configurationType, spawn))
   End Function
 
   ''' <summary>A step saved in its editor (a result code of its step type) is counted on its order line once the

@@ -69,6 +69,27 @@ Public Module Ui
       Thread.Sleep(100)
     End While
   End Sub
+
+  ''' <summary>A control's controls, every level.</summary>
+  Public Iterator Function Descendants(control As Control) As IEnumerable(Of Control)
+    For Each child As Control In control.Controls
+      Yield child
+      For Each grandChild In Descendants(child)
+        Yield grandChild
+      Next
+    Next
+  End Function
+
+  ''' <summary>Opens a dialog as its menu or list does (modal, so not waited on) and waits until it shows.</summary>
+  Public Function OpenDialog(Of TFields)(form As Control, open As Action) As RalnoRo.WinForms.Layout.Screens.DialogForm
+    form.BeginInvoke(open)
+    Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
+    WaitUntil(Function()
+                dialog = App.MainForm.CurrentDialog
+                Return dialog IsNot Nothing AndAlso TypeOf dialog.Configuration.Fields Is TFields AndAlso dialog.IsHandleCreated AndAlso OnUI(Of Boolean)(dialog, Function() dialog.Visible)
+              End Function, GetType(TFields).FullName)
+    Return dialog
+  End Function
 End Module
 
 <Collection("database")>
@@ -273,15 +294,9 @@ Public Class SecurityScreensTests
     Return dal.DBUser.Get(Nothing).Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.DBUser.Fields.USERNAME)).ToList()
   End Function
 
-  ''' <summary>Opens a dialog as its menu or list does (modal, so not waited on) and gives its fields.</summary>
+  ''' <summary>Opens a dialog as its menu or list does and gives its fields.</summary>
   Private Function OpenDialog(Of TFields)(open As Action) As TFields
-    _form.BeginInvoke(open)
-    Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
-    WaitUntil(Function()
-                dialog = App.MainForm.CurrentDialog
-                Return dialog IsNot Nothing AndAlso TypeOf dialog.Configuration.Fields Is TFields AndAlso dialog.IsHandleCreated AndAlso OnUI(Of Boolean)(dialog, Function() dialog.Visible)
-              End Function, GetType(TFields).FullName)
-    Return CType(CObj(dialog.Configuration.Fields), TFields)
+    Return CType(CObj(Ui.OpenDialog(Of TFields)(_form, open).Configuration.Fields), TFields)
   End Function
 
   ''' <summary>Clicks a menu item and waits for its screen in the dock.</summary>
@@ -320,15 +335,6 @@ Public Class SecurityScreensTests
       Yield item
       For Each child In AllItems(item.Items)
         Yield child
-      Next
-    Next
-  End Function
-
-  Private Shared Iterator Function Descendants(control As Control) As IEnumerable(Of Control)
-    For Each child As Control In control.Controls
-      Yield child
-      For Each grandChild In Descendants(child)
-        Yield grandChild
       Next
     Next
   End Function

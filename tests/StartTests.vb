@@ -194,25 +194,4 @@ Public Class StartTests
     Return names
   End Function
 
-  Private Shared Iterator Function Descendants(control As Control) As IEnumerable(Of Control)
-    For Each child As Control In control.Controls
-      Yield child
-      For Each grandChild In Descendants(child)
-        Yield grandChild
-      Next
-    Next
-  End Function
-
-  Private Shared Function OnUI(Of T)(control As Control, f As Func(Of T)) As T
-    Return CType(control.Invoke(f), T)
-  End Function
-
-  Private Shared Sub WaitUntil(condition As Func(Of Boolean), what As String)
-    Dim deadline = DateTime.UtcNow.AddSeconds(120)
-    While Not condition()
-      If DateTime.UtcNow > deadline Then Assert.Fail($"timed out waiting for {what}")
-      Thread.Sleep(100)
-    End While
-  End Sub
-
 End Class

@@ -136,7 +136,7 @@ Public Class StockScreensTests
 
   ''' <summary>Each character as the keyboard gives it to the picker's text box: its key down, then (unless suppressed) its key press.</summary>
   Private Shared Sub TypeInto(picker As System.Windows.Forms.Control, text As String)
-    Dim box = AllControls(picker).OfType(Of System.Windows.Forms.TextBox)().Single()
+    Dim box = Descendants(picker).OfType(Of System.Windows.Forms.TextBox)().Single()
     Dim raise = Sub(name As String, e As EventArgs) GetType(System.Windows.Forms.Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(box, {e})
     For Each c In text
       Dim down As New System.Windows.Forms.KeyEventArgs(If(Char.IsDigit(c), System.Windows.Forms.Keys.D0 + (AscW(c) - AscW("0"c)), System.Windows.Forms.Keys.Divide))
@@ -145,9 +145,5 @@ Public Class StockScreensTests
     Next
     raise("OnLeave", EventArgs.Empty)
   End Sub
-
-  Private Shared Function AllControls(parent As System.Windows.Forms.Control) As IEnumerable(Of System.Windows.Forms.Control)
-    Return parent.Controls.Cast(Of System.Windows.Forms.Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-  End Function
 
 End Class

@@ -167,8 +167,4 @@ Public Class StocktakeTests
     Return shown
   End Function
 
-  Private Shared Function Descendants(c As Control) As IEnumerable(Of Control)
-    Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendants(x)))
-  End Function
-
 End Class
