@@ -138,7 +138,14 @@ Public Class MainForm
                 verifyLoginResult = CType(result.Fields, Login_TwoFactorValidate.Editor.Fields).VerifyLoginResult
             End If
 
-            If StartSession(verifyLoginResult.DBUserID) Then Return True
+            If StartSession(verifyLoginResult.DBUserID) Then
+                ' A temporary password (a reset or a new user's) is changed before the session goes on.
+                Do While WFSV.CurrentUser.IsTemporaryPassword
+                    MessageBoxHelper.ShowOK("Your password is a temporary one. Please change it now.")
+                    If Not ChangePassword() Then Return False
+                Loop
+                Return True
+            End If
         Loop
     End Function
 
@@ -296,26 +303,29 @@ Public Class MainForm
 
     ''' <summary>
     ''' Asks for the current and a new password and has the security web service change it.
+    ''' False when the user cancels (leaves a password empty).
     ''' </summary>
-    Private Sub ChangePassword()
+    Private Function ChangePassword() As Boolean
         Dim oldPassword As String = InputBox("Current Password:", "Change Password")
-        If String.IsNullOrEmpty(oldPassword) Then Exit Sub
+        If String.IsNullOrEmpty(oldPassword) Then Return False
         Dim newPassword As String = InputBox("New Password:", "Change Password")
-        If String.IsNullOrEmpty(newPassword) Then Exit Sub
+        If String.IsNullOrEmpty(newPassword) Then Return False
         If InputBox("Confirm New Password:", "Change Password") <> newPassword Then
             MessageBoxHelper.ShowOK("The new passwords do not match.", True)
-            Exit Sub
+            Return True
         End If
 
         Dim result = SecurityHelper.ChangeUserPassword(_loginCredentials.FullUsername, oldPassword, newPassword)
         If result.IsCriticalError Then
             MessageBoxHelper.ShowOK(result.CriticalErrorMessage, True)
-            Exit Sub
+            Return True
         End If
 
         _loginCredentials.Password = newPassword
+        WFSV.CurrentUser.IsTemporaryPassword = False
         MessageBoxHelper.ShowOK("Your password has been changed.")
-    End Sub
+        Return True
+    End Function
 
     ''' <summary>
     ''' The menus show no counts of their own; they are repainted so a changed caption shows.

@@ -359,7 +359,8 @@ RETURNS SETOF dbo.DBUserRole_row LANGUAGE sql STABLE AS $$
     ORDER BY r.UserRoleName
 $$;
 
--- Silos/DBUserRole.Save: adds or renames a role; a new role starts with no permissions.
+-- Silos/DBUserRole.Save: adds or renames a role; a new role starts with Access Denied to every security group
+-- (a row each, for Role Permissions to change).
 CREATE FUNCTION dbo.usp_Permissions_SaveDBUserRole(INOUT UserRoleID integer DEFAULT NULL, UserRoleName text DEFAULT NULL,
         IsWebUser boolean DEFAULT false, IsWebServiceUser boolean DEFAULT false, IsWindowsUser boolean DEFAULT false,
         UserRoleTypeID integer DEFAULT NULL)
@@ -382,6 +383,8 @@ BEGIN
                 coalesce(usp_Permissions_SaveDBUserRole.IsWebServiceUser, false),
                 coalesce(usp_Permissions_SaveDBUserRole.IsWindowsUser, false))
         RETURNING r.UserRoleID INTO usp_Permissions_SaveDBUserRole.UserRoleID;
+        INSERT INTO dbo.DBUserRoleSecurity (UserRoleID, SecurityGroupID, PermissionTypeID)
+        SELECT usp_Permissions_SaveDBUserRole.UserRoleID, g.SecurityGroupID, 3 FROM dbo.DBSecurityGroup g;
     ELSE
         UPDATE dbo.DBUserRole r SET UserRoleName = trim(usp_Permissions_SaveDBUserRole.UserRoleName),
                                     UserRoleTypeID = coalesce(usp_Permissions_SaveDBUserRole.UserRoleTypeID, r.UserRoleTypeID),
@@ -488,7 +491,7 @@ BEGIN
 END $$;
 
 -- Silos/DBUser_TwoFactorAuthenticatorRequest: gives the user an authenticator secret (if none) and
--- queues the authenticator set-up email (SecurityHelper.ProcessTwoFactorSetupEmails).
+-- queues the authenticator set-up email (SecurityHelper.ProcessTwoFactorSetupEmails) and the security job (596) that sends it.
 CREATE FUNCTION dbo.usp_Permissions_ProcessDBUser_TwoFactorAuthenticatorRequest(DBUserID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
@@ -499,4 +502,5 @@ BEGIN
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The user could not be found';
     END IF;
+    PERFORM dbo.usp_System_ProcessDBSchedule_Immediate(596);
 END $$;

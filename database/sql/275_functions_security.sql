@@ -1,7 +1,8 @@
 -- Users (Silos/DBUser, screen DBUser.Editor): adding, editing and deleting a program user, written by
 -- hand because a user is also a database login (110_permissions.sql, fn_DBUserLoginName). A new user
 -- gets that login with a temporary password, as a password reset gives one (to be changed at the first
--- login); the password reset email takes it from DBUser.TemporaryPassword. Messages starting with '*'
+-- login) and waits for its email, which the security job (596, queued here) sends from DBUser.TemporaryPassword,
+-- as for an admin's password reset. Messages starting with '*'
 -- are the screen's validation messages.
 
 CREATE FUNCTION dbo.usp_Permissions_SaveDBUser(INOUT DBUserID integer DEFAULT NULL, DisplayName text DEFAULT NULL,
@@ -33,6 +34,8 @@ BEGIN
             coalesce(IsUseCase4Authorised, false))
         RETURNING u.DBUserID INTO DBUserID;
         PERFORM dbo.fn_SetDBUserPassword(DBUserID, 'Tmp' || substr(md5(random()::text), 1, 9), true);
+        UPDATE dbo.DBUser AS u SET IsAllPasswordResetEmailPending = true WHERE u.DBUserID = usp_Permissions_SaveDBUser.DBUserID;
+        PERFORM dbo.usp_System_ProcessDBSchedule_Immediate(596);
     ELSE
         IF EXISTS (SELECT 1 FROM dbo.DBUser u WHERE u.DBUserID = usp_Permissions_SaveDBUser.DBUserID
                    AND lower(u.UserName) <> lower(trim(usp_Permissions_SaveDBUser.UserName))) THEN

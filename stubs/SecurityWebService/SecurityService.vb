@@ -165,13 +165,22 @@ Namespace Global.SecurityWebServiceStandIn
             End Using
         End Function
 
-        ''' <summary>VerifySessionModel in: the session stands while its user is known and active.</summary>
+        ''' <summary>
+        ''' VerifySessionModel in: the session stands while its user is known and active and did not begin before
+        ''' the user's forced log-out (usp_Permissions_GetDBUser_ForcedLogOut); else the log-out notes are the answer.
+        ''' </summary>
         Private Function VerifySession(model As JObject) As Object
             Dim dbUserID As Integer? = Int(model, "DBUserID")
+            Dim logInDateTime As Date? = model.GetValue("LogInDateTime", StringComparison.OrdinalIgnoreCase)?.ToObject(Of Date?)()
             Using conn As NpgsqlConnection = OpenService()
                 Dim user As DataRow = UserRow(conn, dbUserID)
                 If user Is Nothing Then Throw New ServiceError("Your session is not valid: the user is not known")
                 If Not user.Field(Of Boolean)("isactive") Then Throw New ServiceError("Your session is not valid: your account is inactive")
+                Dim forced As DataTable = Query(conn, "SELECT * FROM dbo.usp_permissions_getdbuser_forcedlogout(dbuserid => @dbuserid)",
+                                                P("dbuserid", NpgsqlDbType.Integer, dbUserID))
+                If forced.Rows(0).Field(Of Date?)("forcedlogoutdatetime") > logInDateTime Then
+                    Throw New ServiceError(If(forced.Rows(0).Field(Of String)("logoutnotes"), "You have been logged out by an administrator"))
+                End If
             End Using
             Return New JObject()
         End Function

@@ -71,7 +71,8 @@ Namespace Login_TwoFactor.Editor
         End Function
 
         ''' <summary>
-        ''' For an emailed code, asks the security web service to send one now.
+        ''' For an emailed code, asks the security web service to send one now. For the authenticator app
+        ''' while its set-up email has not been sent, asks the service for the set-up (the security job emails it).
         ''' </summary>
         Public Function Main_Save() As Boolean
 
@@ -85,6 +86,13 @@ Namespace Login_TwoFactor.Editor
                         MessageBoxHelper.ShowOK(result.CriticalErrorMessage, True)
                         Return False
                     End If
+                ElseIf .TwoFactorTypeID = 2 AndAlso Not .VerifyLoginResult.IsTwoFactorAuthenticatorEmailSent Then
+                    Dim result = SecurityHelper.TwoFactorAuthenticatorRequest(.VerifyLoginResult.DBUserID, .LoginCredentials.SecurityWebServiceURL)
+                    If result.IsCriticalError Then
+                        MessageBoxHelper.ShowOK(result.CriticalErrorMessage, True)
+                        Return False
+                    End If
+                    MessageBoxHelper.ShowOK($"The {APSV.AuthenticatorAppName} App has not been set up. A setup email is being sent to {.VerifyLoginResult.MaskedEmailAddress}: add the account in the app from its QR code, then enter the app's Access Code.")
                 End If
 
                 IsDirty = False
