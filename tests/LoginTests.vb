@@ -20,8 +20,7 @@ Public Class LoginTests
     Assert.True(result.Success, result.ErrorMessage)
     Assert.False(result.IsTwoFactorAccessCodeRequired)
 
-    Dim dal = _db.NewDataLayer()
-    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
+    Dim dal = OpenDataLayer()
     Dim user = dal.DBUser.Get(result.DBUserID)
     Assert.True(user.Success AndAlso user.IsSingleRow, user.ExtendedErrorMessage)
     Dim userName = user.Data.Rows(0).Field(Of String)(Silos.DBUser.Fields.USERNAME)
@@ -41,5 +40,44 @@ Public Class LoginTests
     Assert.Null(result.DBUserID)
     Assert.Equal("The username or password is incorrect", result.ErrorMessage)
   End Sub
+
+  ''' <summary>
+  ''' The session check MainForm runs each minute (VerifySession with the login time): a session begun before the
+  ''' user's forced log-out (as the security job sets after a password reset) is refused with its notes, a later one stands.
+  ''' </summary>
+  <Fact>
+  Public Sub SessionBegunBeforeAForcedLogOutIsRefusedWithItsNotes()
+    Dim dal = OpenDataLayer()
+    Dim saved = dal.DBUser.Save(Nothing, "Forced", "forced@localhost", True, Nothing, "FL", "forced" & Guid.NewGuid().ToString("N").Substring(0, 8), 3, False, Nothing, Nothing, False, False, Nothing, False, False)
+    Assert.True(saved.Success, saved.ExtendedErrorMessage)
+    Dim loggedIn = Date.Now.AddSeconds(-5)
+    Assert.True(dal.DBUser_ForcedLogOutDateTime.Execute(saved.ReturnValue, "Your password has been reset").Success)
+
+    Dim refused = SecurityHelper.VerifySession(_db.SecurityWebServiceURL, saved.ReturnValue, 0, 0, 0, loggedIn)
+    Assert.True(refused.IsCriticalError)
+    Assert.Equal("Your password has been reset", refused.CriticalErrorMessage)
+    Assert.False(SecurityHelper.VerifySession(_db.SecurityWebServiceURL, saved.ReturnValue, 0, 0, 0, Date.Now.AddSeconds(5)).IsCriticalError)
+  End Sub
+
+  ''' <summary>Every role, seeded or added in User Roles, has a permission per security group for Role Permissions to change.</summary>
+  <Fact>
+  Public Sub EveryRoleHasAPermissionPerSecurityGroup()
+    Dim dal = OpenDataLayer()
+    Dim role = dal.DBUserRole.Save(Nothing, "Role " & Guid.NewGuid().ToString("N").Substring(0, 8), False, False, False, Nothing)
+    Assert.True(role.Success, role.ExtendedErrorMessage)
+    Dim groups = dal.DBSecurityGroup.Get(False).Data.Rows.Count
+    Dim rows = dal.DBUserRoleSecurity.Get(Nothing).Data.AsEnumerable()
+    For Each roleID In {3, CInt(role.ReturnValue)}
+      Dim permissions = rows.Where(Function(r) r.Field(Of Integer)("USERROLEID") = roleID).ToList()
+      Assert.Equal(groups, permissions.Count)
+      Assert.All(permissions, Sub(r) Assert.Equal(3, r.Field(Of Integer)("PERMISSIONTYPEID")))
+    Next
+  End Sub
+
+  Private Function OpenDataLayer() As AppDBService
+    Dim dal = _db.NewDataLayer()
+    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
+    Return dal
+  End Function
 
 End Class

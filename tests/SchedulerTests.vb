@@ -239,12 +239,35 @@ Public Class SchedulerTests
     Assert.True(output.Contains($"job {CInt(DBScheduleJob.SecurityRefreshdrgthnserverDRGTHN)} CompletedWithWarnings"), output)
     Threading.Thread.Sleep(500)
     Dim mail = _hosts.Messages().Skip(before).Single(Function(m) m.Contains($"new-{suffix}@example.test"))
-    Dim password = Text.RegularExpressions.Regex.Match(Text.Encoding.UTF8.GetString(Convert.FromBase64String(Text.RegularExpressions.Regex.Split(mail, "\r?\n\r?\n")(1).Replace(vbCr, "").Replace(vbLf, ""))), "Password: (\w+)").Groups(1).Value
+    Dim password = MailedPassword(mail)
     Using conn As New SqlConnection($"Data Source=127.0.0.1,{_db.Port};Initial Catalog={DatabaseFixture.Database};User ID=GALROREN_new{suffix};Password={password};Encrypt=False")
       conn.Open()
     End Using
     Assert.True(CBool(Scalar("SELECT dbo.fn_IsRoleMember(@p0, 'db_operative')", "galroren_new" & suffix)))
     Assert.False(CBool(Scalar("SELECT dbo.fn_IsRoleMember(@p0, 'galroren_users')", "galroren_left" & suffix)))
   End Sub
+
+  ''' <summary>A user added as Users' Add User saves one is e-mailed its temporary password by the security job the save queued.</summary>
+  <Fact>
+  Public Sub NewUserIsMailedItsTemporaryPasswordByTheSecurityJob()
+    Dim name = "added" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim dal = OpenDataLayer()
+    Dim saved = dal.DBUser.Save(Nothing, "Added", $"{name}@example.test", True, Nothing, "AD", name, 3, False, Nothing, Nothing, False, False, Nothing, False, False)
+    Assert.True(saved.Success, saved.ExtendedErrorMessage)
+    Dim temporary = CStr(Scalar("SELECT TemporaryPassword FROM dbo.DBUser WHERE DBUserID = @p0", saved.ReturnValue))
+    Dim before = _hosts.Messages().Count
+
+    RunScheduler()
+
+    Threading.Thread.Sleep(500)
+    Dim mail = _hosts.Messages().Skip(before).Single(Function(m) m.Contains($"{name}@example.test"))
+    Assert.Equal(temporary, MailedPassword(mail))
+  End Sub
+
+  ''' <summary>The temporary password in a login mail (its body base64-encoded HTML).</summary>
+  Private Shared Function MailedPassword(mail As String) As String
+    Dim body = Text.Encoding.UTF8.GetString(Convert.FromBase64String(Text.RegularExpressions.Regex.Split(mail, "\r?\n\r?\n")(1).Replace(vbCr, "").Replace(vbLf, "")))
+    Return Text.RegularExpressions.Regex.Match(body, "Password: (\w+)").Groups(1).Value
+  End Function
 
 End Class

@@ -278,6 +278,33 @@ Public Class SecurityScreensTests
     End Using
   End Sub
 
+  ''' <summary>
+  ''' The two-factor login of a user whose authenticator app is not set up: choosing the app there asks the security
+  ''' web service for the set-up, so the user's set-up mail (with a new secret) waits for the security job.
+  ''' </summary>
+  <Fact>
+  Public Sub TwoFactorLoginAsksForTheAuthenticatorSetUp()
+    Dim name = "app" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim saved = APSV.DataLayer.DBUser.Save(Nothing, "App User", name & "@localhost", True, Nothing, "AU", name, 3, True, Nothing, Nothing, False, False, Nothing, False, False)
+    Assert.True(saved.Success, saved.ExtendedErrorMessage)
+    Dim id As Integer = saved.ReturnValue
+    Dim login = SecurityHelper.VerifyLogin(name, APSV.DataLayer.DBUser.Get(id).Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.DBUser.Fields.TEMPORARYPASSWORD), "test-device", _db.SecurityWebServiceURL)
+    Assert.True(login.IsTwoFactorAccessCodeRequired AndAlso Not login.IsTwoFactorAuthenticatorEmailSent, login.ErrorMessage)
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.Login_TwoFactor.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.Login_TwoFactor.Editor.Configuration), New GALROREN.Main.Screens.Login_TwoFactor.Editor.SpawnParameters With {
+                                                                                     .LoginCredentials = New Models.LoginCredentials With {.SecurityWebServiceURL = _db.SecurityWebServiceURL}, .VerifyLoginResult = login}))
+    Dim dialog = App.MainForm.CurrentDialog
+    OnUI(dialog, Function()
+                   fields.TwoFactorTypeIDComboBox.SelectedValue = 2
+                   Return True
+                 End Function)
+    Press(dialog, fields.MainSaveButton)
+    WaitUntil(Function()
+                APSV.DataLayer.ExpireAllCache()
+                Return APSV.DataLayer.DBUser_IsTwoFactorAuthenticatorEmailPending.Get().Data.AsEnumerable().Any(Function(r) r.Field(Of Integer)("DBUSERID") = id)
+              End Function, "the set-up mail waiting")
+    Assert.NotNull(APSV.DataLayer.DBUser.Get(id).Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.DBUser.Fields.TWOFACTORSECRETKEY))
+  End Sub
+
   ''' <summary>The six digits an authenticator app shows for the secret at a 30-second step (RFC 6238).</summary>
   Private Shared Function Totp(secret As String, timeStep As Long) As String
     Dim counter = BitConverter.GetBytes(timeStep)

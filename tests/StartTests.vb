@@ -14,6 +14,10 @@ Imports Xunit
 Public Class StartTests
 
   Private ReadOnly _db As DatabaseFixture
+  Private _form As GALROREN.Main.Screens.MainForm
+  Private _ui As Thread
+  Private _loadError As Exception
+  Private ReadOnly _loaded As New ManualResetEventSlim()
 
   Public Sub New(db As DatabaseFixture)
     _db = db
@@ -21,49 +25,14 @@ Public Class StartTests
 
   <Fact>
   Public Sub LoginRefusesAWrongPasswordThenShowsTheMenusOfTheUserWhichOpenTheirScreens()
-    ' The app instance is pointed at the fixture's stand-ins by the program's own settings.
-    Environment.SetEnvironmentVariable("GALROREN_DBSERVER", $"127.0.0.1,{_db.Port}")
-    Environment.SetEnvironmentVariable("GALROREN_SECURITYWEBSERVICEURL", _db.SecurityWebServiceURL)
-    Models.AppInstance.ApplyLocalSettings(MAINFORMSV.AppInstances)
-
-    Dim form As GALROREN.Main.Screens.MainForm = Nothing
-    Dim loaded As New ManualResetEventSlim()
-    Dim loadError As Exception = Nothing
-    ' Show runs OnLoad, which logs in and builds the menus before it returns.
-    Dim ui As New Thread(Sub()
-                           Try
-                             form = ProgramMainForm()
-                             form.Show()
-                           Catch ex As Exception
-                             loadError = ex
-                           Finally
-                             loaded.Set()
-                           End Try
-                           If loadError Is Nothing Then Application.Run(form)
-                         End Sub) With {.IsBackground = True}
-    ui.SetApartmentState(ApartmentState.STA)
-    ui.Start()
     Try
-      Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
-      WaitUntil(Function()
-                  dialog = App.MainForm?.CurrentDialog
-                  Return dialog IsNot Nothing AndAlso dialog.IsHandleCreated AndAlso OnUI(Of Boolean)(dialog, Function() dialog.Visible)
-                End Function, "the login dialog")
+      Dim dialog = StartProgram()
       Dim fields = CType(CType(dialog.Configuration, Configuration).Fields, GALROREN.Main.Screens.Login_Instance.Editor.Fields)
 
       ' Wrong password: the service's message is shown in a message box and the login stays open.
       LogIn(dialog, fields, "not-the-password")
-      Dim messageBox As Form = Nothing
-      WaitUntil(Function()
-                  messageBox = OnUI(dialog, Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name.Contains("MessageBox")))
-                  Return messageBox IsNot Nothing
-                End Function, "the message box of the wrong password")
+      CloseBox(dialog, Function(f) f.GetType().Name.Contains("MessageBox"))
       Assert.Equal("The username or password is incorrect", fields.VerifyLoginResult.ErrorMessage)
-      OnUI(messageBox, Function()
-                         messageBox.Close()
-                         Return True
-                       End Function)
-      WaitUntil(Function() OnUI(Of Boolean)(dialog, Function() Application.OpenForms.Cast(Of Form)().All(Function(f) f IsNot messageBox)), "the message box to close")
       ' The screen clears the refused password once its message box has closed.
       WaitUntil(Function() OnUI(Of Boolean)(dialog, Function() String.IsNullOrEmpty(CStr(fields.PasswordTextBox.Value))), "the refused password to be cleared")
       Assert.Same(dialog, App.MainForm.CurrentDialog)
@@ -73,8 +42,9 @@ Public Class StartTests
       ' Right password: the dialog closes, the user's session starts and the menus are built from
       ' the user's permissions (the Admin role may see every item).
       LogIn(dialog, fields, DatabaseFixture.Password)
-      WaitUntil(Function() loaded.IsSet, "the main window to load")
-      Assert.Null(loadError)
+      WaitUntil(Function() _loaded.IsSet, "the main window to load")
+      Assert.Null(_loadError)
+      Dim form = _form
       Assert.Same(form, App.MainForm)
       Dim items = OnUI(form, Function() MenuItemNames(form.TopMenu))
       Assert.Equal(DatabaseFixture.User, WFSV.CurrentUser.UserName)
@@ -136,11 +106,91 @@ Public Class StartTests
       Assert.False(OnUI(Of Boolean)(form, Function() grid.IsDirty OrElse App.MainForm.IsModal))
       Assert.True(OnUI(Of Boolean)(form, Function() Descendants(grid).OfType(Of DataGridView)().First().AllowUserToAddRows))
     Finally
-      ' Logged out first, so the window's once-a-minute session check does nothing after the test.
-      WFSV.CurrentUser = Nothing
-      If form IsNot Nothing AndAlso form.IsHandleCreated Then form.BeginInvoke(New Action(AddressOf form.Close))
-      ui.Join(TimeSpan.FromSeconds(10))
+      CloseProgram()
     End Try
+  End Sub
+
+  ''' <summary>
+  ''' A user with a temporary password (a new user's) is asked for a new one, on Change Password's own boxes,
+  ''' before the session goes on; the main window then shows and the new password logs in.
+  ''' </summary>
+  <Fact>
+  Public Sub TemporaryPasswordIsChangedBeforeTheSessionGoesOn()
+    Dim name = "tmp" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim dal = _db.NewDataLayer()
+    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
+    Dim saved = dal.DBUser.Save(Nothing, "Temporary", name & "@localhost", True, Nothing, "TP", name, 3, False, Nothing, Nothing, False, False, Nothing, False, False)
+    Assert.True(saved.Success, saved.ExtendedErrorMessage)
+    Dim temporary = dal.DBUser.Get(saved.ReturnValue).Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.DBUser.Fields.TEMPORARYPASSWORD)
+    Try
+      Dim dialog = StartProgram()
+      LogIn(dialog, CType(CType(dialog.Configuration, Configuration).Fields, GALROREN.Main.Screens.Login_Instance.Editor.Fields), temporary, name)
+      CloseBox(_form, Function(f) f.GetType().Name.Contains("MessageBox"))
+      For Each answer In {temporary, "Own#Pass-2024", "Own#Pass-2024"}
+        CloseBox(_form, Function(f) f.Text = "Change Password", Sub(box)
+                                                                   Descendants(box).OfType(Of TextBox)().First().Text = answer
+                                                                   Descendants(box).OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                                                 End Sub)
+      Next
+      CloseBox(_form, Function(f) f.GetType().Name.Contains("MessageBox"))
+      WaitUntil(Function() _loaded.IsSet, "the main window to load")
+      Assert.Null(_loadError)
+      Assert.Equal(name, WFSV.CurrentUser.UserName)
+      Assert.False(WFSV.CurrentUser.IsTemporaryPassword)
+      Assert.True(GALROREN.Common.Helpers.SecurityHelper.VerifyLogin(name, "Own#Pass-2024", "test-device", _db.SecurityWebServiceURL).Success)
+    Finally
+      CloseProgram()
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' Starts the program's window, pointed at the fixture's stand-ins by its own settings, on a thread of its own
+  ''' (Show runs OnLoad, which logs in and builds the menus before it returns), and gives its login dialog.
+  ''' </summary>
+  Private Function StartProgram() As RalnoRo.WinForms.Layout.Screens.DialogForm
+    Environment.SetEnvironmentVariable("GALROREN_DBSERVER", $"127.0.0.1,{_db.Port}")
+    Environment.SetEnvironmentVariable("GALROREN_SECURITYWEBSERVICEURL", _db.SecurityWebServiceURL)
+    Models.AppInstance.ApplyLocalSettings(MAINFORMSV.AppInstances)
+    _ui = New Thread(Sub()
+                       Try
+                         _form = ProgramMainForm()
+                         _form.Show()
+                       Catch ex As Exception
+                         _loadError = ex
+                       Finally
+                         _loaded.Set()
+                       End Try
+                       If _loadError Is Nothing Then Application.Run(_form)
+                     End Sub) With {.IsBackground = True}
+    _ui.SetApartmentState(ApartmentState.STA)
+    _ui.Start()
+    Dim dialog As RalnoRo.WinForms.Layout.Screens.DialogForm = Nothing
+    WaitUntil(Function()
+                dialog = App.MainForm?.CurrentDialog
+                Return dialog IsNot Nothing AndAlso dialog.IsHandleCreated AndAlso OnUI(Of Boolean)(dialog, Function() dialog.Visible)
+              End Function, "the login dialog")
+    Return dialog
+  End Function
+
+  ''' <summary>Logged out first, so the window's once-a-minute session check does nothing after the test.</summary>
+  Private Sub CloseProgram()
+    WFSV.CurrentUser = Nothing
+    If _form IsNot Nothing AndAlso _form.IsHandleCreated Then _form.BeginInvoke(New Action(AddressOf _form.Close))
+    _ui?.Join(TimeSpan.FromSeconds(10))
+  End Sub
+
+  ''' <summary>Waits for a modal box the login opens, answers it (else closes it) and waits until it has gone.</summary>
+  Private Shared Sub CloseBox(dialog As Control, match As Func(Of Form, Boolean), Optional answer As Action(Of Form) = Nothing)
+    Dim box As Form = Nothing
+    WaitUntil(Function()
+                box = OnUI(dialog, Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso match(f)))
+                Return box IsNot Nothing
+              End Function, "a box of the login")
+    OnUI(box, Function()
+                If answer Is Nothing Then box.Close() Else answer(box)
+                Return True
+              End Function)
+    WaitUntil(Function() OnUI(Of Boolean)(dialog, Function() Application.OpenForms.Cast(Of Form)().All(Function(f) f IsNot box)), "the box to close")
   End Sub
 
   ''' <summary>
@@ -153,9 +203,9 @@ Public Class StartTests
     Return CType(forms.GetType().GetProperty("MainForm").GetValue(forms), GALROREN.Main.Screens.MainForm)
   End Function
 
-  Private Shared Sub LogIn(dialog As Form, fields As GALROREN.Main.Screens.Login_Instance.Editor.Fields, password As String)
+  Private Shared Sub LogIn(dialog As Form, fields As GALROREN.Main.Screens.Login_Instance.Editor.Fields, password As String, Optional user As String = DatabaseFixture.User)
     OnUI(dialog, Function()
-                   fields.UserNameTextBox.Value = DatabaseFixture.User
+                   fields.UserNameTextBox.Value = user
                    fields.PasswordTextBox.Value = password
                    Return True
                  End Function)
