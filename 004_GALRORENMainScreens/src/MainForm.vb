@@ -109,7 +109,7 @@ Public Class MainForm
 #Region " Login "
 
     ''' <summary>
-    ''' Shows the login dialogs until the user is logged in (True) or cancels the first one (False).
+    ''' Shows the login dialogs until the user is logged in (True) or cancels the first one or the new password (False).
     ''' The instance login is used unless no instance is set up, then the full login.
     ''' </summary>
     Private Function Login() As Boolean
