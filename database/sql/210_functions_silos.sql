@@ -2809,31 +2809,6 @@ BEGIN
     END IF;
 END $$;
 
--- Silos/DestructionCertificate_AssetList
-CREATE TYPE dbo."usp_getdestructioncertificate_assetlist_row" AS ("assetserialno" text, "compositedeliverydate" date, "destroyedqty" integer, "destructioncertificateid" integer);
-CREATE FUNCTION dbo."usp_getdestructioncertificate_assetlist"("destructioncertificateid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdestructioncertificate_assetlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."compositedeliverydate",
-           t."destroyedqty",
-           t."destructioncertificateid"
-    FROM dbo."destructioncertificate" t
-    WHERE ($1 IS NULL OR t."destructioncertificateid" = $1)
-    ORDER BY t."destructioncertificateid"
-$$;
-
--- Silos/DestructionCertificate_FileRef
-CREATE FUNCTION dbo."usp_savedestructioncertificate_fileref"("assetfilerefid" integer DEFAULT NULL, "certificatefilerefid" integer DEFAULT NULL, INOUT "destructioncertificateid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."destructioncertificate" AS t ("assetfilerefid", "certificatefilerefid") VALUES ($1, $2) RETURNING t."destructioncertificateid" INTO "usp_savedestructioncertificate_fileref"."destructioncertificateid";
-    ELSE
-        UPDATE dbo."destructioncertificate" AS t SET "assetfilerefid" = $1, "certificatefilerefid" = $2 WHERE t."destructioncertificateid" = $3;
-    END IF;
-END $$;
-
 -- Silos/DestructionCertificate_WebList
 CREATE TYPE dbo."usp_getdestructioncertificate_weblist_row" AS ("assetfilerefid" integer, "assetqty" integer, "assettypeid" integer, "assettypename" text, "certificatefilerefid" integer, "certificatenotext" text, "clientid" integer, "consignmentclientid" integer, "consignmentclientname" text, "destroyeddate" date, "destructioncertificateid" integer, "signedtext" text, "trafficlightid" integer, "weight" numeric, "salesorderno" integer);
 CREATE FUNCTION dbo."usp_getdestructioncertificate_weblist"("dbsearchtext" text DEFAULT NULL, "destroyeddatefrom" date DEFAULT NULL, "destroyeddateto" date DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "salesorderno" integer DEFAULT NULL)
@@ -5662,62 +5637,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_triageasset_reportlist_row" LANGUAGE sq
            t."totalassetcount"
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_UndoDispatchApprovalList
-CREATE TYPE dbo."usp_getsalesorderline_undodispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "dispatchapproveddate" date, "isinstorage" boolean, "isnotinstorage" boolean, "isselected" boolean, "locationid" integer, "locationname" text, "manufacturerid" integer, "manufacturername" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "dispatchorderid" integer, "dispatchapprovedbyuid" integer, "dispatchapproveddatetime" timestamp, "dispatchapproveduserinitials" text, "undo" boolean, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "salesorderno" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "consignmentclientid" integer, "consignmentclientname" text, "dispatchapprovedstatusname" text, "stocklocationfullname" text, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_undodispatchapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchapproveddate" date DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "dispatchapprovedbyuid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assettypeid",
-           t."assettypename",
-           t."dispatchapproveddate",
-           t."isinstorage",
-           t."isnotinstorage",
-           t."isselected",
-           t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."manufacturerid",
-           t."manufacturername",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."trafficlightid",
-           t."dispatchorderid",
-           t."dispatchapprovedbyuid",
-           t."dispatchapproveddatetime",
-           t."dispatchapproveduserinitials",
-           t."undo",
-           t."handlingunitstocklocationname",
-           t."repatassetdecisionid",
-           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."repatassetdecisionid"),
-           t."salesorderno",
-           t."criticalfailurecategoryid",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."dispatchapprovedstatusname" FROM dbo."dispatchapprovedstatus" x WHERE x."dispatchapprovedstatusid" = t."dispatchapprovedstatusid"),
-           t."stocklocationfullname",
-           t."stocklocationname"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assettypeid" = $3)
-      AND ($4 IS NULL OR t."dispatchapproveddate" = $4)
-      AND (NOT coalesce($5, false) OR t."isinstorage")
-      AND (NOT coalesce($6, false) OR t."isnotinstorage")
-      AND ($7 IS NULL OR t."locationid" = $7)
-      AND ($8 IS NULL OR t."manufacturerid" = $8)
-      AND ($9 IS NULL OR t."salesorderid" = $9)
-      AND ($10 IS NULL OR t."dispatchorderid" = $10)
-      AND ($12 IS NULL OR upper(t."handlingunitstocklocationname") = upper($12))
-      AND ($13 IS NULL OR t."repatassetdecisionid" = $13)
-      AND ($14 IS NULL OR t."criticalfailurecategoryid" = $14)
-      AND ($15 IS NULL OR t."consignmentclientid" = $15)
-      AND ($16 IS NULL OR upper(t."stocklocationname") = upper($16))
     ORDER BY t."salesorderlineid"
 $$;
 

@@ -6,7 +6,7 @@
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderlineid integer DEFAULT NULL, isovernight boolean DEFAULT NULL,
         dispatchorderid integer DEFAULT NULL, assetid integer DEFAULT NULL, isupdated boolean DEFAULT NULL, salesorderid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
-DECLARE l record; v_cage integer; v_layer integer; v_old integer; v_oldcage integer;
+DECLARE l record; v_cage integer; v_layer integer; v_old integer; v_oldcage integer; v_instock boolean;
 BEGIN
     FOR l IN SELECT x.* FROM dbo.salesorderline x
              WHERE (x.salesorderlineid = $1 OR x.assetid = $4 OR x.salesorderid = $6 OR x.dispatchorderid = $3
@@ -20,6 +20,8 @@ BEGIN
             RAISE EXCEPTION '*Stock Cage ''%'' has no layer ''%''', l.stockcagestocklocationname, l.stocklayerstocklocationname;
         END IF;
         SELECT a.stocklayerstocklocationid, a.stockcagestocklocationid INTO v_old, v_oldcage FROM dbo.asset a WHERE a.assetid = l.assetid;
+        -- a destroyed or dispatched line stays out of stock
+        v_instock := v_layer IS NOT NULL AND l.destroyeddate IS NULL AND l.dispatcheddate IS NULL AND NOT coalesce(l.isdestroyed, false);
         IF v_layer IS DISTINCT FROM v_old AND v_layer IS NOT NULL THEN
             IF EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage AND (s.isclosed OR s.iscomplete))
                OR EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationid = v_layer AND s.isstocklayercomplete) THEN
@@ -35,7 +37,7 @@ BEGIN
                     l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp);
         END IF;
         UPDATE dbo.asset a SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
-            isinstock = v_layer IS NOT NULL, isstocklayer = v_layer IS NOT NULL,
+            isinstock = v_instock, isstocklayer = v_layer IS NOT NULL,
             instockstockcagestocklocationid = v_cage, instockstocklocationname = dbo.stocklocation_fullname(v_layer),
             instockstocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
             instockstocklayerstocklocationname = l.stocklayerstocklocationname,
@@ -47,7 +49,7 @@ BEGIN
             assetmatchtypename = (SELECT y.assetmatchtypename FROM dbo.assetmatchtype y WHERE y.assetmatchtypeid = l.assetmatchtypeid)
         WHERE a.assetid = l.assetid;
         UPDATE dbo.salesorderline x SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
-            isinstock = v_layer IS NOT NULL, stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
+            isinstock = v_instock, stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
             instockstocklocationname = dbo.stocklocation_fullname(v_layer), hascheckinphoto = x.filerefid IS NOT NULL,
             stocklocationfullname = dbo.stocklocation_fullname(v_layer), isallinstock = v_layer IS NOT NULL,
             locationid = coalesce((SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage), x.locationid),

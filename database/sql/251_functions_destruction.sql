@@ -3,7 +3,8 @@
 -- or dispatched; approving it for destruction sets its approval date and the status Destruction Approved (18);
 -- destroying it sets its destroyed date and the status Destroyed (6); a batch destruction groups the lines it
 -- destroys by consignment client, asset type and order into unsigned certificates of destruction, which
--- signing marks Signed. 210_functions_silos.sql leaves these procedures to this file.
+-- signing marks Signed Pending File (job 195 makes its files, then Signed). 210_functions_silos.sql leaves these
+-- procedures to this file.
 
 ALTER TABLE dbo.destructionapprovalimport
     ADD COLUMN IF NOT EXISTS "RowNo" integer,
@@ -58,7 +59,7 @@ CREATE FUNCTION dbo.usp_GetDestructionApproval_InvalidImport(ConsignmentClientID
 RETURNS SETOF dbo."usp_getdestructionapproval_invalidimport_row" LANGUAGE sql STABLE AS $$
     SELECT i."AssetSerialNo", i."ConsignmentClientID", i.destructionapprovalimportid, i."ErrorMessage", i."RowNo", i."ErrorMessage"
     FROM dbo.destructionapprovalimport i
-    WHERE i."ConsignmentClientID" = $1 AND NOT i."IsValid"
+    WHERE ($1 IS NULL OR i."ConsignmentClientID" = $1) AND NOT i."IsValid"
     ORDER BY i."RowNo"
 $$;
 
@@ -240,10 +241,13 @@ BEGIN
         SELECT g.qty, g.qty, v_date, g.consignmentclientid, g.consignmentclientid, g.assettypeid,
                (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = g.salesorderid), 1, true, false, 2,
                (SELECT t.ewccode FROM dbo.assettype t WHERE t.assettypeid = g.assettypeid),
-               (SELECT concat_ws(', ', c2.address1, c2.address2, c2.address3) FROM dbo.client c2 WHERE c2.clientid = g.consignmentclientid),
+               (SELECT concat_ws(', ', nullif(a.address1, ''), nullif(a.address2, ''), nullif(a.address3, ''), nullif(a.town, ''),
+                                 nullif(a.county, ''), nullif(a.postcode, ''))
+                FROM dbo.client c2 JOIN dbo.address a ON a.addressid = c2.mainaddressid WHERE c2.clientid = g.consignmentclientid),
                (SELECT c2.keycontactphone FROM dbo.client c2 WHERE c2.clientid = g.consignmentclientid)
         RETURNING c.destructioncertificateid INTO v_certid;
-        UPDATE dbo.destructioncertificate c SET certificateno = v_certid, certificatenotext = 'DC' || lpad(v_certid::text, 6, '0')
+        UPDATE dbo.destructioncertificate c SET certificateno = v_certid, certificatenotext = 'DC' || lpad(v_certid::text, 6, '0'),
+            certificatefilenameprefix = 'DC' || lpad(v_certid::text, 6, '0')
         WHERE c.destructioncertificateid = v_certid;
         UPDATE dbo.salesorderline l SET destructioncertificateid = v_certid, hasdestructioncertificateid = v_certid,
             destructioncertificatenotext = 'DC' || lpad(v_certid::text, 6, '0')
@@ -287,17 +291,23 @@ BEGIN
     WHERE a.assetid = l.assetid;
 END $$;
 
--- Signing: the certificate given, else every unsigned certificate the list's filters show.
+-- Signing: the certificate given, else every unsigned certificate the list's filters show, with the signer's
+-- signature image; they wait for their files (Signed Pending File), which job 195 makes at once.
 CREATE FUNCTION dbo.usp_ProcessDestructionCertificate_Sign(AssetTypeID integer DEFAULT NULL, ConsignmentClientID integer DEFAULT NULL,
         DBSearchText text DEFAULT NULL, DestroyedDateFrom date DEFAULT NULL, DestroyedDateTo date DEFAULT NULL,
         DestructionCertificateID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE
     v_user text;
+    v_image bytea;
 BEGIN
-    SELECT coalesce(u.userdisplayname, u.username) INTO v_user FROM dbo.dbuser u
+    SELECT coalesce(u.userdisplayname, u.username), u.signatureimage INTO v_user, v_image FROM dbo.dbuser u
     WHERE lower('galroren_' || u.username) = lower(session_user) LIMIT 1;
-    UPDATE dbo.destructioncertificate c SET issigned = true, isunsigned = false, destructioncertificatestatusid = 3, trafficlightid = 1,
+    IF v_image IS NULL THEN
+        RAISE EXCEPTION '*Your user has no signature image to sign with';
+    END IF;
+    UPDATE dbo.destructioncertificate c SET issigned = true, isunsigned = false, destructioncertificatestatusid = 2, trafficlightid = 1,
+        signatureimage = v_image,
         signedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') || coalesce(' ' || v_user, ''),
         signedbyuserdisplayname = coalesce(v_user, session_user)
     WHERE NOT c.issigned
@@ -308,6 +318,7 @@ BEGIN
     IF NOT FOUND THEN
         RAISE EXCEPTION '*There are no unsigned certificates of destruction to sign';
     END IF;
+    PERFORM dbo.usp_System_ProcessDBSchedule_Immediate(195);
 END $$;
 
 CREATE TYPE dbo."usp_getdestructioncertificate_list_row" AS ("assetqty" integer, "assettypeid" integer, "assettypename" text, "certificatenotext" text, "consignmentclientid" integer, "consignmentclientname" text, "destroyeddate" date, "destructioncertificateid" integer, "weight" numeric, "signedtext" text, "trafficlightid" integer, "destructioncertificatestatusname" text, "destructioncertificatestatusid" integer, "salesorderno" integer);

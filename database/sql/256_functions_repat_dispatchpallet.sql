@@ -263,8 +263,8 @@ DECLARE
     v_id integer;
 BEGIN
     INSERT INTO dbo.stocklocation AS s (stocklocationtypeid, dispatchorderid, layercount, locationid, parentstocklocationname, isactive,
-            stocklocationstatusid, addedtext)
-    VALUES (8, $1, coalesce($2, 1), $3, $4, true, 10, to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+            stocklocationstatusid, addedtext, addeddatetime)
+    VALUES (8, $1, coalesce($2, 1), $3, $4, true, 10, to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'), localtimestamp)
     RETURNING s.stocklocationid INTO v_id;
     UPDATE dbo.stocklocation s SET stockcagestocklocationname = 'P' || v_id WHERE s.stocklocationid = v_id;
     INSERT INTO dbo.stocklocation (stocklocationtypeid, parentstocklocationid, dispatchpalletstocklocationid, dispatchorderid, locationid,

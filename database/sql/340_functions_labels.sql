@@ -53,10 +53,14 @@ CREATE TYPE dbo.usp_getstocklocation_dispatchpalletlabel_row AS (addeddatetime t
         stocklocationid integer, stocklocationname text, stocklocationtypename text, ownerclientname text);
 CREATE FUNCTION dbo.usp_GetStockLocation_DispatchPalletLabel(stocklocationid integer DEFAULT NULL)
 RETURNS SETOF dbo.usp_getstocklocation_dispatchpalletlabel_row LANGUAGE sql STABLE AS $$
-    SELECT s.addeddatetime, s.compositeconsignmentclientname, s.dispatchorderno, s.dispatchordernotext, d.clientname,
-           s.dispatchtoshortaddress, s.stocklocationid, s.stocklocationname, t.stocklocationtypename, o.clientname
+    SELECT s.addeddatetime, coalesce(s.compositeconsignmentclientname, cc.clientname), coalesce(s.dispatchorderno, x.dispatchorderno),
+           coalesce(s.dispatchordernotext, x.dispatchordernotext), d.clientname, coalesce(s.dispatchtoshortaddress, x.dispatchtofulladdress),
+           s.stocklocationid, s.stocklocationname, t.stocklocationtypename, o.clientname
     FROM dbo.stocklocation s LEFT JOIN dbo.stocklocationtype t ON t.stocklocationtypeid = s.stocklocationtypeid
-        LEFT JOIN dbo.client d ON d.clientid = s.dispatchtoclientid LEFT JOIN dbo.client o ON o.clientid = s.ownerclientid
+        LEFT JOIN dbo.dispatchorder x ON x.dispatchorderid = s.dispatchorderid
+        LEFT JOIN dbo.client cc ON cc.clientid = x.consignmentclientid
+        LEFT JOIN dbo.client d ON d.clientid = coalesce(s.dispatchtoclientid, x.dispatchtoclientid)
+        LEFT JOIN dbo.client o ON o.clientid = coalesce(s.ownerclientid, x.ownerclientid)
     WHERE s.stocklocationid = $1
 $$;
 

@@ -175,7 +175,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_byassetid_row" LANGUAGE sql STABLE AS $
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_DispatchApprovalList
+-- Silos/SalesOrderLine_DispatchApprovalList: the lines Approve All for Dispatch takes (in stock, on no dispatch order, not
+-- approved for destruction), by the screen's filters.
 CREATE TYPE dbo."usp_getsalesorderline_dispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "isselected" boolean, "ownerclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "weighbridgeticketname" text, "assetmodelname" text, "manufacturername" text, "manufacturerid" integer, "locationid" integer, "isallcriticalfail" boolean, "badgeclientname" text, "labelclientname" text, "filterassetmatchtypeid" integer, "assetmatchtypename" text, "isinstorage" boolean, "isnotinstorage" boolean, "failurecategoryid" integer, "failurecategoryname" text, "filterassetstatusid" integer, "locationname" text, "dispatchorderid" integer, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "isrepatriation" boolean, "consignmentclientname" text, "stocklocationfullname" text, "stocklocationname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "modelgroupname" text, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer, "servicecontractname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_dispatchapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql STABLE AS $$
@@ -224,7 +225,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql 
            t."servicecontractid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
     FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."assetserialno" = $2) AND ($3 IS NULL OR t."assettypeid" = $3) AND ($4 IS NULL OR t."consignmentclientid" = $4) AND ($5 IS NULL OR t."ownerclientid" = $5) AND ($6 IS NULL OR t."salesorderid" = $6) AND ($7 IS NULL OR t."manufacturerid" = $7) AND ($8 IS NULL OR t."locationid" = $8) AND ($12 IS NULL OR t."failurecategoryid" = $12) AND ($14 IS NULL OR t."dispatchorderid" = $14) AND ($15 IS NULL OR t."handlingunitstocklocationname" = $15) AND ($16 IS NULL OR t."repatassetdecisionid" = $16) AND ($18 IS NULL OR t."stocklocationname" = $18) AND ($19 IS NULL OR t."returnreasonid" = $19) AND ($20 IS NULL OR t."modelgroupid" = $20) AND ($21 IS NULL OR t."workflowtypeid" = $21) AND ($22 IS NULL OR t."servicecontractid" = $22)
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."assetserialno" = $2) AND ($3 IS NULL OR t."assettypeid" = $3) AND ($4 IS NULL OR t."consignmentclientid" = $4) AND ($5 IS NULL OR t."ownerclientid" = $5) AND ($6 IS NULL OR t."salesorderid" = $6) AND ($7 IS NULL OR t."manufacturerid" = $7) AND ($8 IS NULL OR t."locationid" = $8) AND ($12 IS NULL OR t."failurecategoryid" = $12) AND t."dispatchorderid" IS NULL AND NOT t."isdestructionapproved" AND dbo.SalesOrderLine_IsInStock(t) AND ($9 IS NULL OR t."filterassetmatchtypeid" = $9) AND ($13 IS NULL OR t."assetstatusid" = $13) AND (NOT coalesce($10, false) OR t."isinstorage") AND (NOT coalesce($11, false) OR NOT t."isinstorage") AND (NOT coalesce($17, false) OR t."isrepatriation") AND ($15 IS NULL OR t."handlingunitstocklocationname" = $15) AND ($16 IS NULL OR t."repatassetdecisionid" = $16) AND ($18 IS NULL OR t."stocklocationname" = $18) AND ($19 IS NULL OR t."returnreasonid" = $19) AND ($20 IS NULL OR t."modelgroupid" = $20) AND ($21 IS NULL OR t."workflowtypeid" = $21) AND ($22 IS NULL OR t."servicecontractid" = $22)
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -296,14 +297,17 @@ $$;
 CREATE TYPE dbo."usp_getstocklocation_dispatchlayerlist_row" AS ("assetcount" integer, "dispatchlayercompletedtext" text, "dispatchpalletstocklocationid" integer, "isactive" boolean, "isdispatchlayercomplete" boolean, "isnotdispatchlayercomplete" boolean, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "stocklocationno" integer, "assettypename" text);
 CREATE FUNCTION dbo."usp_getstocklocation_dispatchlayerlist"("dispatchpalletstocklocationid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocklocation_dispatchlayerlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetcount",
+    SELECT (SELECT count(*)::int FROM dbo.salesorderline l JOIN dbo.stocklocation p ON p.stocklocationid = t.dispatchpalletstocklocationid
+            WHERE upper(l.dispatchpalletstocklocationname) = upper(coalesce(p.stockcagestocklocationname, 'P' || p.stocklocationid))
+              AND l.dispatchlayerstocklocationname = coalesce(t.stocklocationname, t.stocklocationno::text)
+              AND l.dispatchapprovedstatusid IN (2, 3)),
            t."dispatchlayercompletedtext",
            t."dispatchpalletstocklocationid",
            t."isactive",
            t."isdispatchlayercomplete",
            t."isnotdispatchlayercomplete",
            t."stocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stocklocationid"),
+           coalesce(t."stocklocationname", t."stocklocationno"::text),
            (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
            t."trafficlightid",
            t."stocklocationno",

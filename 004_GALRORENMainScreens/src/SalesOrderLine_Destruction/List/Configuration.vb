@@ -255,6 +255,7 @@ Namespace SalesOrderLine_Destruction.List
 
                 ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
 
+                _businessLogic.RefreshState()
                 SelectInitialControl()
 
                 If APSV.IsRefreshMenuCount Then MainForm.RefreshMenuItems()
