@@ -3,11 +3,12 @@
 -- Approval list. 210_functions_silos.sql leaves these procedures to this file.
 
 -- Silos/DestructionCertificate_AssetList (the Assets Destroyed report): the destroyed lines on the certificate, one
--- asset each, with the date the asset was delivered.
+-- asset each, with the date the asset was delivered (else checked in).
 CREATE TYPE dbo."usp_getdestructioncertificate_assetlist_row" AS ("assetserialno" text, "compositedeliverydate" date, "destroyedqty" integer, "destructioncertificateid" integer);
 CREATE FUNCTION dbo.usp_GetDestructionCertificate_AssetList(DestructionCertificateID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getdestructioncertificate_assetlist_row" LANGUAGE sql STABLE AS $$
-    SELECT l.assetserialno, coalesce(l.compositedeliverydate, l.actualdeliverydate, o.actualdeliverydatetime::date, o.scheduleddeliverydate),
+    SELECT l.assetserialno,
+           coalesce(l.compositedeliverydate, l.actualdeliverydate, o.actualdeliverydatetime::date, o.scheduleddeliverydate, l.checkedindate),
            1, l.destructioncertificateid
     FROM dbo.salesorderline l LEFT JOIN dbo.salesorder o ON o.salesorderid = l.salesorderid
     WHERE l.destructioncertificateid = $1
