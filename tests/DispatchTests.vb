@@ -94,6 +94,31 @@ Public Class DispatchTests
   End Sub
 
   ''' <summary>
+  ''' Dispatch Approval lists the client's assets in stock on no dispatch order and not approved for destruction;
+  ''' approved, an asset leaves that list for the Undo Dispatch Approval list, whose ticked row (Undo) takes it off again.
+  ''' </summary>
+  <Fact>
+  Public Sub DispatchApprovalListsFreeAssetsAndTheUndoListUndoesThem()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Dispatch approval " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim free = "DAF-" & order.SalesOrderID, doomed = "DAD-" & order.SalesOrderID
+    CheckIn(dal, order.SalesOrderID, "DAC-" & order.SalesOrderID, free, doomed)
+    Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(AssetSerialNo:=doomed, SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
+    Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
+    Dim listed = Function() dal.SalesOrderLine_DispatchApprovalList.Get(ConsignmentClientID:=order.ClientID, DispatchOrderID:=dispatchOrderId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")).ToList()
+    Assert.Equal({free}, listed())
+
+    Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", free))
+    Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
+    dal.ExpireAllCache()
+    Assert.Empty(listed())
+    Dim row = dal.SalesOrderLine_UndoDispatchApprovalList.Get(DispatchOrderID:=dispatchOrderId).Data.Rows.Cast(Of DataRow)().Single()
+    Dim undone = dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, row.Field(Of Boolean?)("Undo").GetValueOrDefault())
+    Assert.True(undone.Success, undone.ErrorMessage)
+    Assert.Equal(0L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)))
+  End Sub
+
+  ''' <summary>
   ''' Picking by the pick dialog: the scanned asset of an order made available to pick goes on a new dispatch pallet,
   ''' which, closed, is offered to a dispatch load; put on the load and dispatched, the asset is Dispatched, the load
   ''' shows it and the pallet is Dispatched. An open pallet is not offered to a load.
@@ -101,7 +126,8 @@ Public Class DispatchTests
   <Fact>
   Public Sub PickedPalletIsLoadedOnceClosedAndDispatched()
     Dim dal = OpenDataLayer(_db)
-    Dim order = NewOrder(_db, "Dispatch pick " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim clientName = "Dispatch pick " & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim order = NewOrder(_db, clientName)
     Dim serial = "DPK-" & order.SalesOrderID
     CheckIn(dal, order.SalesOrderID, "DPC-" & order.SalesOrderID, serial)
     Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
@@ -117,6 +143,12 @@ Public Class DispatchTests
     Dim palletId = pallet.Field(Of Integer)("DispatchPalletStockLocationID")
     Dim picked = dal.SalesOrderLine_DispatchLayerStockLocationID.Execute("1", pallet.Field(Of String)("DispatchPalletStockLocationName"), Nothing, lineId, dispatchOrderId, Nothing, Nothing, Nothing, Nothing)
     Assert.True(picked.Success, picked.ErrorMessage)
+    ' The pallet's label names the order's client, dispatch-to client and address; its layer grid names layer 1 with the asset.
+    Dim label = dal.StockLocation_DispatchPalletLabel.Get(palletId).Data.Rows(0)
+    Assert.Equal({clientName, clientName, "9 Quay Street, Hull, HU2 2BB"}, {label.Field(Of String)("CompositeConsignmentClientName"), label.Field(Of String)("DispatchToClientName"), label.Field(Of String)("DispatchToShortAddress")})
+    Assert.NotNull(label.Field(Of Date?)("AddedDateTime"))
+    Dim layer = dal.StockLocation_DispatchLayerList.Get(palletId).Data.Rows(0)
+    Assert.Equal(("1", 1), (layer.Field(Of String)("StockLocationName"), layer.Field(Of Integer)("AssetCount")))
 
     Dim offered = Function() dal.StockLocation_DispatchPalletIsCompleteOrClosedList.Get(dispatchOrderId, Nothing, Nothing, Nothing).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("DispatchPalletStockLocationID")).ToList()
     Assert.DoesNotContain(palletId, offered())

@@ -141,13 +141,17 @@ Public Class OrdersTests
 
   ''' <summary>
   ''' Destruction: the order's assets are approved by the screen's filters, the batch destruction at their cage
-  ''' destroys them and makes one unsigned certificate, which signing marks Signed; destroying again finds
-  ''' nothing approved and says so.
+  ''' destroys them and makes one unsigned certificate (the client's address, its number as the files' prefix, its
+  ''' assets listed); destroying again finds nothing approved and says so, and recalculating the lines keeps them out
+  ''' of stock. Signing needs the signer's signature image; signed, the certificate waits for job 195 (queued), whose
+  ''' report takes the image, and is Signed once its files are saved.
   ''' </summary>
   <Fact>
   Public Sub ApprovedAssetsAreDestroyedInBatchOnACertificateThatIsThenSigned()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Destruction client")
+    Dim addressId = CInt(dal.Address.Save("2 Mill Lane", Nothing, Nothing, Nothing, Nothing, "YO1 1AA", "York").ReturnValue)
+    Scalar(_db, "UPDATE dbo.Client SET MainAddressID = @p0 WHERE ClientID = @p1", addressId, order.ClientID)
     Dim cage = "DC-" & order.SalesOrderID
     CheckIn(dal, order.SalesOrderID, cage, "DES-1", "DES-2")
     ' The Destruction Approval screen's list, with the parameters its Silo sends.
@@ -165,14 +169,48 @@ Public Class OrdersTests
     Dim certificate = Assert.Single(certificates.Data.AsEnumerable())
     Assert.Equal(2, certificate.Field(Of Integer)("AssetQty"))
     Assert.Equal("Unsigned", certificate.Field(Of String)("DestructionCertificateStatusName"))
-
-    Dim signed = dal.DestructionCertificate_Sign.Execute(Nothing, Nothing, Nothing, Nothing, Nothing, certificate.Field(Of Integer)("DestructionCertificateID"))
-    Assert.True(signed.Success, signed.ErrorMessage)
-    Assert.Equal(3, CInt(Scalar(_db, "SELECT DestructionCertificateStatusID FROM dbo.DestructionCertificate WHERE ConsignmentClientID = @p0", order.ClientID)))
+    Dim id = certificate.Field(Of Integer)("DestructionCertificateID")
+    Assert.Equal("2 Mill Lane, York, YO1 1AA", dal.DestructionCertificate.Get(id).Data.Rows(0).Field(Of String)("ConsignmentClientFullAddress"))
+    Assert.Equal("DC" & id.ToString("000000") & " - Assets Destroyed", New GALROREN.Common.Reports.AssetsDestroyed.Custom.Report(id).DocumentFileName)
+    Assert.Equal({"DES-1", "DES-2"}, dal.DestructionCertificate_AssetList.Get(id).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")))
 
     Dim again = dal.SalesOrderLine_DestroyAll.Execute(Date.Today, cage, False)
     Assert.False(again.Success)
     Assert.Equal("*There are no assets approved for destruction here", again.ErrorMessage)
+    Assert.True(dal.SalesOrderLine_CalcTotals.Execute(SalesOrderID:=order.SalesOrderID).Success)
+    Assert.Equal(0L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0 AND IsInStock", order.SalesOrderID)))
+
+    Dim sign = Function() dal.DestructionCertificate_Sign.Execute(Nothing, Nothing, Nothing, Nothing, Nothing, id)
+    Assert.Equal("*Your user has no signature image to sign with", sign().ErrorMessage)
+    Using image As New System.Drawing.Bitmap(20, 10), png As New MemoryStream()
+      image.Save(png, System.Drawing.Imaging.ImageFormat.Png)
+      Scalar(_db, "UPDATE dbo.DBUser SET SignatureImage = @p0 WHERE UserName = @p1", png.ToArray(), DatabaseFixture.User)
+    End Using
+    Dim signed = sign()
+    Assert.True(signed.Success, signed.ErrorMessage)
+    Dim status = Function() CInt(Scalar(_db, "SELECT DestructionCertificateStatusID FROM dbo.DestructionCertificate WHERE DestructionCertificateID = @p0", id))
+    Assert.Equal(2, status())
+    Assert.True(CLng(Scalar(_db, "SELECT count(*) FROM dbo.DBScheduleJobQueue q JOIN dbo.DBScheduleJob j USING (JobID) WHERE j.JobDefID = 195")) > 0)
+    dal.ExpireAllCache()
+    Assert.NotNull(New GALROREN.Common.Reports.DestructionCertificate.Custom.Report(id).GenerateReport())
+    Assert.True(dal.DestructionCertificate_FileRef.Save(Nothing, Nothing, id).Success)
+    Assert.Equal(3, status())
+  End Sub
+
+  ''' <summary>The destruction approval import's Export Invalid Row(s) to Excel writes the invalid rows with their reasons.</summary>
+  <Fact>
+  Public Sub DestructionApprovalImportExportsItsInvalidRows()
+    Dim dal = OpenDataLayer(_db)
+    Dim clientId = NewOrder(_db, "Destruction import").ClientID
+    Scalar(_db, "INSERT INTO dbo.DestructionApprovalImport (""RowNo"", ""AssetSerialNo"", ""ConsignmentClientID"") VALUES (2, 'NO-SUCH', @p0)", clientId)
+    Assert.True(dal.DestructionApprovalImport_Validate.Execute(clientId).Success)
+    Dim workbook = Path.Combine(Path.GetTempPath(), $"invalid-{Guid.NewGuid():N}.xlsx")
+    Assert.True(New RalnoRo.Reporting.Helpers.ReportHelper(New GALROREN.Common.Reports.DestructionApproval_InvalidImport.Excel.Report()).SaveAsExcel(fileFullName:=workbook))
+    Using package As New ExcelPackage(New FileInfo(workbook))
+      Dim cells = package.Workbook.Worksheets(1).Cells.Select(Function(c) c.Text).ToList()
+      Assert.Contains("NO-SUCH", cells)
+      Assert.Contains("The serial number is not an asset of this client in stock", cells)
+    End Using
   End Sub
 
   ''' <summary>
