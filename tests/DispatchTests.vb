@@ -200,3 +200,45 @@ Public Class HiddenTabTests
   End Sub
 
 End Class
+
+''' <summary>Asset Destruction (Dispatch menu) in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
+<Collection("database")>
+Public Class AssetDestructionScreenTests
+  Implements IClassFixture(Of LoggedInWindow)
+
+  Private ReadOnly _db As DatabaseFixture
+  Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+
+  Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    window.LogIn(db)
+    _db = db
+    _form = window.Form
+  End Sub
+
+  ''' <summary>Filtered on a cage holding an asset approved for destruction, the list offers Destroy Asset (F1).</summary>
+  <Fact>
+  Public Sub FilterOnACageWithApprovedAssetsOffersDestroyAsset()
+    Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
+    Dim order = NewOrder(_db, "Operative destruction")
+    Dim cage = "ODC-" & order.SalesOrderID
+    CheckIn(dal, order.SalesOrderID, cage, "ODS-" & order.SalesOrderID)
+    Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
+    Ui.OnUI(_form, Function()
+                     RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrderLine_Destruction.List.Configuration), New GALROREN.Main.Screens.SalesOrderLine_Destruction.List.SpawnParameters, False)
+                     Return True
+                   End Function)
+    Dim fields As GALROREN.Main.Screens.SalesOrderLine_Destruction.List.Fields = Nothing
+    Ui.WaitUntil(Function() Ui.OnUI(_form, Function()
+                                             fields = TryCast(TryCast(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)?.Configuration.Fields, GALROREN.Main.Screens.SalesOrderLine_Destruction.List.Fields)
+                                             Return fields IsNot Nothing
+                                           End Function), "Asset Destruction")
+
+    Dim destroyEnabled = Ui.OnUI(_form, Function()
+                                          fields.StockCageStockLocationNameFilterTextBox.Value = cage
+                                          fields.FilterPanelFilterButton.ButtonControl.PerformClick()
+                                          Return CType(fields.AddSalesOrderLine_DestructionButton.ButtonControl, System.Windows.Forms.Control).Enabled
+                                        End Function)
+    Assert.True(destroyEnabled)
+  End Sub
+
+End Class
