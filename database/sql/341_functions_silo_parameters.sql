@@ -299,7 +299,7 @@ CREATE FUNCTION dbo."usp_getstocklocation_dispatchlayerlist"("dispatchpalletstoc
 RETURNS SETOF dbo."usp_getstocklocation_dispatchlayerlist_row" LANGUAGE sql STABLE AS $$
     SELECT (SELECT count(*)::int FROM dbo.salesorderline l JOIN dbo.stocklocation p ON p.stocklocationid = t.dispatchpalletstocklocationid
             WHERE upper(l.dispatchpalletstocklocationname) = upper(coalesce(p.stockcagestocklocationname, 'P' || p.stocklocationid))
-              AND l.dispatchlayerstocklocationname = coalesce(t.stocklocationname, t.stocklocationno::text)
+              AND l.dispatchlayerstocklocationname = t.stocklocationname
               AND l.dispatchapprovedstatusid IN (2, 3)),
            t."dispatchlayercompletedtext",
            t."dispatchpalletstocklocationid",
@@ -307,7 +307,7 @@ RETURNS SETOF dbo."usp_getstocklocation_dispatchlayerlist_row" LANGUAGE sql STAB
            t."isdispatchlayercomplete",
            t."isnotdispatchlayercomplete",
            t."stocklocationid",
-           coalesce(t."stocklocationname", t."stocklocationno"::text),
+           t."stocklocationname",
            (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
            t."trafficlightid",
            t."stocklocationno",
