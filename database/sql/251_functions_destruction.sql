@@ -215,6 +215,14 @@ BEGIN
     WHERE a.assetid IN (SELECT l.assetid FROM dbo.salesorderline l WHERE l.salesorderlineid = ANY ($1));
 END $$;
 
+-- A client's main address on one line (a certificate's client address).
+CREATE FUNCTION dbo.Client_FullAddress(ClientID integer)
+RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT concat_ws(', ', nullif(a.address1, ''), nullif(a.address2, ''), nullif(a.address3, ''), nullif(a.town, ''),
+                     nullif(a.county, ''), nullif(a.postcode, ''))
+    FROM dbo.client c JOIN dbo.address a ON a.addressid = c.mainaddressid WHERE c.clientid = $1
+$$;
+
 -- Batch destruction: every approved line in stock at the location is destroyed, and one unsigned certificate
 -- of destruction is made per consignment client, asset type and order.
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_DestroyAll(DestroyedDate date DEFAULT NULL, StockLocationName text DEFAULT NULL,
@@ -241,9 +249,7 @@ BEGIN
         SELECT g.qty, g.qty, v_date, g.consignmentclientid, g.consignmentclientid, g.assettypeid,
                (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = g.salesorderid), 1, true, false, 2,
                (SELECT t.ewccode FROM dbo.assettype t WHERE t.assettypeid = g.assettypeid),
-               (SELECT concat_ws(', ', nullif(a.address1, ''), nullif(a.address2, ''), nullif(a.address3, ''), nullif(a.town, ''),
-                                 nullif(a.county, ''), nullif(a.postcode, ''))
-                FROM dbo.client c2 JOIN dbo.address a ON a.addressid = c2.mainaddressid WHERE c2.clientid = g.consignmentclientid),
+               dbo.Client_FullAddress(g.consignmentclientid),
                (SELECT c2.keycontactphone FROM dbo.client c2 WHERE c2.clientid = g.consignmentclientid)
         RETURNING c.destructioncertificateid INTO v_certid;
         UPDATE dbo.destructioncertificate c SET certificateno = v_certid, certificatenotext = 'DC' || lpad(v_certid::text, 6, '0'),

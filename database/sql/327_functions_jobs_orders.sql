@@ -107,12 +107,13 @@ BEGIN
              FROM dbo.SalesOrderLine l WHERE coalesce(l.IsDestroyed, false) AND l.DestructionCertificateID IS NULL
              GROUP BY l.ConsignmentClientID, l.AssetTypeID, l.SalesOrderID, l.DestroyedDate LOOP
         INSERT INTO dbo.DestructionCertificate AS c (AssetQty, DestroyedQty, DestroyedDate, ConsignmentClientID, ClientID, AssetTypeID,
-                SalesOrderNo, DestructionCertificateStatusID, IsUnsigned, IsSigned, TrafficLightID, EWCCode)
+                SalesOrderNo, DestructionCertificateStatusID, IsUnsigned, IsSigned, TrafficLightID, EWCCode, ConsignmentClientFullAddress)
         VALUES (cardinality(g.ids), cardinality(g.ids), g.DestroyedDate, g.ConsignmentClientID, g.ConsignmentClientID, g.AssetTypeID,
                 (SELECT o.SalesOrderNo FROM dbo.SalesOrder o WHERE o.SalesOrderID = g.SalesOrderID), 1, true, false, 2,
-                (SELECT t.EWCCode FROM dbo.AssetType t WHERE t.AssetTypeID = g.AssetTypeID))
+                (SELECT t.EWCCode FROM dbo.AssetType t WHERE t.AssetTypeID = g.AssetTypeID), dbo.Client_FullAddress(g.ConsignmentClientID))
         RETURNING c.DestructionCertificateID INTO v_certid;
-        UPDATE dbo.DestructionCertificate c SET CertificateNo = v_certid, CertificateNoText = 'DC' || lpad(v_certid::text, 6, '0')
+        UPDATE dbo.DestructionCertificate c SET CertificateNo = v_certid, CertificateNoText = 'DC' || lpad(v_certid::text, 6, '0'),
+            CertificateFileNamePrefix = 'DC' || lpad(v_certid::text, 6, '0')
         WHERE c.DestructionCertificateID = v_certid;
         UPDATE dbo.SalesOrderLine l SET DestructionCertificateID = v_certid, HasDestructionCertificateID = v_certid,
                DestructionCertificateNoText = 'DC' || lpad(v_certid::text, 6, '0')
