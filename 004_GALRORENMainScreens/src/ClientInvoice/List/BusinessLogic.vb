@@ -92,8 +92,9 @@ Namespace ClientInvoice.List
                     If screenResult.Result <> System.Windows.Forms.DialogResult.Cancel Then
                         If .ClientInvoiceID.HasValue Then
                             'Edit the Client Invoice we just added
+                            Dim newClientInvoiceID = .ClientInvoiceID
                             MainForm.OpenScreen(GetType(GALROREN.Main.Screens.ClientInvoice.Details.Configuration),
-                                            New GALROREN.Main.Screens.ClientInvoice.Details.SpawnParameters With {.ClientInvoiceID = .ClientInvoiceID}, False)
+                                            New GALROREN.Main.Screens.ClientInvoice.Details.SpawnParameters With {.ClientInvoiceID = newClientInvoiceID}, False)
                         End If
                     End If
                 End With
