@@ -2700,53 +2700,11 @@ RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_row" LANGUAGE sql STABLE AS
 $$;
 
 -- Silos/DebitCreditInvoiceLineType
-CREATE FUNCTION dbo."usp_savedebitcreditinvoicelinetype"(INOUT "debitcreditinvoicelinetypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "isncrrefreq" boolean DEFAULT NULL, "linetypename" text DEFAULT NULL, "nominalcodeid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."debitcreditinvoicelinetype" AS t ("invoicetypeid", "isncrrefreq", "linetypename", "nominalcodeid") VALUES ($2, coalesce($3, false), $4, $5) RETURNING t."debitcreditinvoicelinetypeid" INTO "usp_savedebitcreditinvoicelinetype"."debitcreditinvoicelinetypeid";
-    ELSE
-        UPDATE dbo."debitcreditinvoicelinetype" AS t SET "invoicetypeid" = $2, "isncrrefreq" = coalesce($3, false), "linetypename" = $4, "nominalcodeid" = $5 WHERE t."debitcreditinvoicelinetypeid" = $1;
-    END IF;
-END $$;
-
--- Silos/DebitCreditInvoiceLineType
 CREATE FUNCTION dbo."usp_deletedebitcreditinvoicelinetype"("debitcreditinvoicelinetypeid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     DELETE FROM dbo."debitcreditinvoicelinetype" t WHERE t."debitcreditinvoicelinetypeid" = $1;
-END $$;
-
--- Silos/DebitCreditInvoiceLineType_List
-CREATE TYPE dbo."usp_getdebitcreditinvoicelinetype_list_row" AS ("debitcreditinvoicelinetypeid" integer, "invoicetypeid" integer, "invoicetypename" text, "isncrrefreq" boolean, "lastupdatedbyuserinitals" text, "linetypename" text, "sortorder" integer, "nominalcode" text, "lastupdateddatetime" timestamp);
-CREATE FUNCTION dbo."usp_getdebitcreditinvoicelinetype_list"("invoicetypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."debitcreditinvoicelinetypeid",
-           t."invoicetypeid",
-           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
-           t."isncrrefreq",
-           t."lastupdatedbyuserinitals",
-           t."linetypename",
-           t."sortorder",
-           t."nominalcode",
-           t."lastupdateddatetime"
-    FROM dbo."debitcreditinvoicelinetype" t
-    WHERE ($1 IS NULL OR t."invoicetypeid" = $1)
-    ORDER BY t."debitcreditinvoicelinetypeid"
-$$;
-
--- Silos/DebitCreditInvoiceLineType_SortOrder
-CREATE FUNCTION dbo."usp_savedebitcreditinvoicelinetype_sortorder"(INOUT "debitcreditinvoicelinetypeid" integer DEFAULT NULL, "sortorder" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."debitcreditinvoicelinetype" AS t ("sortorder") VALUES ($2) RETURNING t."debitcreditinvoicelinetypeid" INTO "usp_savedebitcreditinvoicelinetype_sortorder"."debitcreditinvoicelinetypeid";
-    ELSE
-        UPDATE dbo."debitcreditinvoicelinetype" AS t SET "sortorder" = $2 WHERE t."debitcreditinvoicelinetypeid" = $1;
-    END IF;
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------

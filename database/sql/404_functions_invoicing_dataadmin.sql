@@ -1,0 +1,60 @@
+-- Invoicing and Data Admin by hand (issue 32): Debit & Credit Line Types in their sort order with who last changed
+-- them, and the seed model the Gas Regulator check-in gives. 210_functions_silos.sql leaves these procedures to this file.
+
+-- The fixed model of the Gas Regulator check-in (Enums.AssetModel.DomesticRegulator, chosen with
+-- Enums.AssetType.GasRegulator) is a model of that type, so the lists of a type's models hold it.
+UPDATE dbo.assetmodel SET assettypeid = 2, isactive = true WHERE assetmodelid = 3000 AND assettypeid IS NULL;
+
+-- Line types saved before they took a sort order are numbered after the others of their invoice type.
+UPDATE dbo.debitcreditinvoicelinetype t SET sortorder = n.sortorder
+FROM (SELECT x.debitcreditinvoicelinetypeid,
+             (SELECT coalesce(max(y.sortorder), 0) FROM dbo.debitcreditinvoicelinetype y WHERE y.invoicetypeid IS NOT DISTINCT FROM x.invoicetypeid)
+             + row_number() OVER (PARTITION BY x.invoicetypeid ORDER BY x.debitcreditinvoicelinetypeid) AS sortorder
+      FROM dbo.debitcreditinvoicelinetype x WHERE x.sortorder IS NULL) n
+WHERE t.debitcreditinvoicelinetypeid = n.debitcreditinvoicelinetypeid;
+
+-- Silos/DebitCreditInvoiceLineType: a new line type goes last in its invoice type's order; each save records who
+-- saved it and when.
+CREATE FUNCTION dbo.usp_SaveDebitCreditInvoiceLineType(INOUT DebitCreditInvoiceLineTypeID integer DEFAULT NULL,
+        InvoiceTypeID integer DEFAULT NULL, IsNCRRefReq boolean DEFAULT NULL, LineTypeName text DEFAULT NULL,
+        NominalCodeID integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo.debitcreditinvoicelinetype AS t (invoicetypeid, isncrrefreq, linetypename, nominalcodeid, sortorder)
+        VALUES ($2, coalesce($3, false), $4, $5,
+                (SELECT coalesce(max(x.sortorder), 0) + 1 FROM dbo.debitcreditinvoicelinetype x WHERE x.invoicetypeid IS NOT DISTINCT FROM $2))
+        RETURNING t.debitcreditinvoicelinetypeid INTO usp_SaveDebitCreditInvoiceLineType.DebitCreditInvoiceLineTypeID;
+    ELSE
+        UPDATE dbo.debitcreditinvoicelinetype t SET invoicetypeid = $2, isncrrefreq = coalesce($3, false), linetypename = $4, nominalcodeid = $5
+        WHERE t.debitcreditinvoicelinetypeid = $1;
+    END IF;
+    UPDATE dbo.debitcreditinvoicelinetype t SET lastupdateddatetime = localtimestamp,
+        lastupdatedbyuserinitals = (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID())
+    WHERE t.debitcreditinvoicelinetypeid = $1;
+END $$;
+
+-- Silos/DebitCreditInvoiceLineType_SortOrder: the list's ^/V saves a line type's new place.
+CREATE FUNCTION dbo.usp_SaveDebitCreditInvoiceLineType_SortOrder(INOUT DebitCreditInvoiceLineTypeID integer DEFAULT NULL,
+        SortOrder integer DEFAULT NULL)
+LANGUAGE sql AS $$
+    UPDATE dbo.debitcreditinvoicelinetype t SET sortorder = $2, lastupdateddatetime = localtimestamp,
+        lastupdatedbyuserinitals = (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID())
+    WHERE t.debitcreditinvoicelinetypeid = $1
+    RETURNING t.debitcreditinvoicelinetypeid;
+$$;
+
+-- Silos/DebitCreditInvoiceLineType_List: an invoice type's line types in their sort order, with their nominal code.
+CREATE TYPE dbo."usp_getdebitcreditinvoicelinetype_list_row" AS ("debitcreditinvoicelinetypeid" integer, "invoicetypeid" integer, "invoicetypename" text, "isncrrefreq" boolean, "lastupdatedbyuserinitals" text, "linetypename" text, "sortorder" integer, "nominalcode" text, "lastupdateddatetime" timestamp);
+CREATE FUNCTION dbo.usp_GetDebitCreditInvoiceLineType_List(InvoiceTypeID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_list_row" LANGUAGE sql STABLE AS $$
+    SELECT t.debitcreditinvoicelinetypeid, t.invoicetypeid,
+           (SELECT x.invoicetypename FROM dbo.invoicetype x WHERE x.invoicetypeid = t.invoicetypeid), t.isncrrefreq,
+           t.lastupdatedbyuserinitals, t.linetypename, t.sortorder,
+           coalesce((SELECT x.nominalcode FROM dbo.nominalcode x WHERE x.nominalcodeid = t.nominalcodeid), t.nominalcode),
+           t.lastupdateddatetime
+    FROM dbo.debitcreditinvoicelinetype t
+    WHERE ($1 IS NULL OR t.invoicetypeid = $1)
+    ORDER BY t.sortorder NULLS LAST, t.debitcreditinvoicelinetypeid
+$$;
