@@ -103,12 +103,18 @@ RETURNS TABLE (l dbo.salesorderline, storagedaycount integer) LANGUAGE sql STABL
       AND ($3 IS NULL OR l.assetmodelid = $3) AND ($4 IS NULL OR l.assettypeid = $4) AND ($5 IS NULL OR l.consignmentclientid = $5)
 $$;
 
+-- A line's asset status: its asset's while the asset is on the line (check-in and processing keep the asset's), else the line's.
+CREATE FUNCTION dbo.AssetStorage_StatusID(l dbo.salesorderline)
+RETURNS integer LANGUAGE sql STABLE AS $$
+    SELECT coalesce((SELECT a.assetstatusid FROM dbo.asset a WHERE a.assetid = l.assetid AND a.salesorderlineid = l.salesorderlineid), l.assetstatusid)
+$$;
+
 CREATE TYPE dbo."usp_getassetstorage_list_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "storagedaycount" integer, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text, "handlingunitstocklocationname" text);
 CREATE FUNCTION dbo.usp_GetAssetStorage_List(FromDate date DEFAULT NULL, ToDate date DEFAULT NULL, AssetModelID integer DEFAULT NULL,
         AssetTypeID integer DEFAULT NULL, ConsignmentClientID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getassetstorage_list_row" LANGUAGE sql STABLE AS $$
     SELECT (s.l).assetid, (s.l).assetmodelid, (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = (s.l).assetmodelid),
-           (s.l).assetserialno, (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = (s.l).assetstatusid),
+           (s.l).assetserialno, (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = dbo.AssetStorage_StatusID(s.l)),
            (s.l).assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = (s.l).assettypeid),
            coalesce((s.l).checkedindatetime, (s.l).checkedindate::timestamp), (s.l).consignmentclientid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = (s.l).consignmentclientid), (s.l).salesorderlineid,
@@ -134,7 +140,7 @@ RETURNS SETOF dbo."usp_getassetstorage_summarylist_row" LANGUAGE sql STABLE AS $
            (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = g.servicecontractid),
            g.cageid, coalesce((SELECT dbo.StockReport_Name(x) FROM dbo.stocklocation x WHERE x.stocklocationid = g.cageid), g.cagename),
            g.assets, g.days, (SELECT x.failurecategoryname FROM dbo.failurecategory x WHERE x.failurecategoryid = g.failurecategoryid), g.hu
-    FROM (SELECT (s.l).assetmodelid, (s.l).assetstatusid, (s.l).assettypeid, (s.l).consignmentclientid, (s.l).servicecontractid,
+    FROM (SELECT (s.l).assetmodelid, dbo.AssetStorage_StatusID(s.l) AS assetstatusid, (s.l).assettypeid, (s.l).consignmentclientid, (s.l).servicecontractid,
                  dbo.StockReport_CageID(s.l) AS cageid, nullif(btrim((s.l).stockcagestocklocationname), '') AS cagename,
                  (s.l).criticalfailurecategoryid AS failurecategoryid, (s.l).handlingunitstocklocationname AS hu,
                  count(*)::int AS assets, sum(s.storagedaycount)::int AS days
