@@ -106,6 +106,13 @@ RETURNS SETOF dbo."usp_getsalesorder_search_row" LANGUAGE sql STABLE AS $$
     ORDER BY s.salesorderid
 $$;
 
+-- The TorviNo client, whose asset owner library Asset Owner Summary imports ("Import TorviNo Limited Assets"): the client
+-- of that name. Asset Owner Summary lists it and every client with an asset owner library (client assets).
+CREATE FUNCTION dbo.Client_IsTorviNo(t dbo.client)
+RETURNS boolean LANGUAGE sql STABLE AS $$
+    SELECT t.istorvino OR upper(btrim(t.clientname)) LIKE 'TORVINO%'
+$$;
+
 -- The client drop-downs (Silos/Client_SimpleList: consignment clients of Add Consignment Order, clients of Add Service
 -- Contract, Client Prices ...): each client's flags as its rows stand (not Other, with a service contract, with an
 -- active confirmed one, with invoice line types), since the Silo also narrows a cached list by them; each flag asked
@@ -117,7 +124,9 @@ CREATE FUNCTION dbo.usp_GetClient_SimpleList(ClientID integer DEFAULT NULL, IsAc
         IsMixedRepatStockCage boolean DEFAULT NULL, HasClientInvoiceLineType boolean DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclient_simplelist_row" LANGUAGE sql STABLE AS $$
     SELECT s.* FROM (
-        SELECT t.clientid, t.clientname, t.isactive, NOT t.isother AS isnotother, t.hasclientassetimport,
+        SELECT t.clientid, t.clientname, t.isactive, NOT t.isother AS isnotother,
+               t.hasclientassetimport OR dbo.Client_IsTorviNo(t) OR EXISTS (SELECT 1 FROM dbo.clientasset a WHERE a.clientid = t.clientid)
+                   AS hasclientassetimport,
                EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.clientid = t.clientid AND c.isactive) AS hasservicecontract,
                EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.clientid = t.clientid AND c.isactive AND c.isconfirmed)
                    AS hasactiveconfirmedservicecontract,
@@ -165,9 +174,9 @@ RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
            t."isforeignassetcheckinphotoreq",
            t."clienttext",
            (SELECT count(*)::int FROM dbo."clientassettype" x WHERE x."clientid" = t."clientid"),
-           t."hasclientassetimport_torvino",
-           t."hasnoclientassetimport_torvino",
-           t."istorvino",
+           EXISTS (SELECT 1 FROM dbo.clientassetimport_torvino i WHERE i."ClientID" = t.clientid),
+           NOT EXISTS (SELECT 1 FROM dbo.clientassetimport_torvino i WHERE i."ClientID" = t.clientid),
+           dbo.Client_IsTorviNo(t),
            (SELECT count(*)::int FROM dbo."clientbadgelabel" x WHERE x."clientid" = t."clientid"),
            t."foreignassetmodelgroupcount",
            (SELECT count(*)::int FROM dbo."clientinvoicelinetype" x WHERE x."clientid" = t."clientid"),

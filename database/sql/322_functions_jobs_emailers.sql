@@ -30,14 +30,14 @@ WHERE NOT EXISTS (SELECT 1 FROM dbo.RepatAssetStatus s WHERE s.RepatAssetStatusI
 
 -- Silos/SalesOrderLine_RepatSummaryList: per suggested (composite) owner, its repatriation lines counted by
 -- status; lines with no owner make the industry list's row. HasSuggestedOwnerEmailNotSent /
--- HasActiveRepatAssetSuggestedOwnerRecipient select.
+-- HasActiveRepatAssetSuggestedOwnerRecipient select. An undo import is an owner's (the industry list's row takes none).
 CREATE TYPE dbo."usp_getsalesorderline_repatsummarylist_row" AS ("allownersemailnotsentcount" integer, "allownersemailsentcount" integer, "allownersnotificationexpiredcount" integer, "approvedfordestructioncount" integer, "approvedfordispatchcount" integer, "compositeownerclientid" integer, "compositeownerclientname" text, "hasownerdecisioninprogress" boolean, "hasownerimportinprogress" boolean, "hassuggestedowneremailnotsent" boolean, "ownerdecisioninprogresscount" integer, "ownerimportinprogresscount" integer, "repatassetactionid" integer, "repatassetpendingcount" integer, "suggestedowneremailnotsentcount" integer, "suggestedowneremailsentcount" integer, "suggestedownernotificationexpiredcount" integer, "isnotindustrylist" boolean, "hasdispatchanddestruction" boolean, "dispatchrequiredcount" integer, "isimportable" boolean, "hasnoactiverepatassetsuggestedownerrecipient" boolean, "hasactiverepatassetsuggestedownerrecipient" boolean, "hasundorepatassetactionimportinprogress" boolean, "hasnoundorepatassetactionimportinprogress" boolean);
 CREATE FUNCTION dbo.usp_GetSalesOrderLine_RepatSummaryList(CompositeOwnerClientID integer DEFAULT NULL,
         HasSuggestedOwnerEmailNotSent boolean DEFAULT NULL, HasActiveRepatAssetSuggestedOwnerRecipient boolean DEFAULT NULL)
 RETURNS SETOF dbo.usp_getsalesorderline_repatsummarylist_row LANGUAGE sql STABLE AS $$
     SELECT s.n4, s.n5, s.n6, s.n9, s.n10, s.clientid, coalesce(s.clientname, 'Industry List'), s.n7 > 0, s.n8 > 0, s.n1 > 0, s.n7, s.n8,
            NULL::integer, s.total, s.n1, s.n2, s.n3, s.clientid IS NOT NULL, s.n9 > 0 AND s.n10 > 0, s.n11, (s.n2 + s.n5) > 0 AND s.n8 = 0,
-           NOT s.recipient, s.recipient, false, true
+           NOT s.recipient, s.recipient, s.undoimport, s.clientid IS NOT NULL AND NOT s.undoimport
     FROM (SELECT l.CompositeOwnerClientID AS clientid, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = l.CompositeOwnerClientID) AS clientname,
                  count(*)::int AS total,
                  count(*) FILTER (WHERE l.RepatAssetStatusID = 1)::int AS n1, count(*) FILTER (WHERE l.RepatAssetStatusID = 2)::int AS n2,
@@ -47,7 +47,8 @@ RETURNS SETOF dbo.usp_getsalesorderline_repatsummarylist_row LANGUAGE sql STABLE
                  count(*) FILTER (WHERE l.RepatAssetStatusID = 9)::int AS n9, count(*) FILTER (WHERE l.RepatAssetStatusID = 10)::int AS n10,
                  count(*) FILTER (WHERE l.RepatAssetStatusID = 11)::int AS n11,
                  EXISTS (SELECT 1 FROM dbo.Contact k WHERE k.ClientID = l.CompositeOwnerClientID AND k.IsRepatAssetSuggestedOwnerRecipient
-                         AND k.IsActive AND k.EmailAddress IS NOT NULL) AS recipient
+                         AND k.IsActive AND k.EmailAddress IS NOT NULL) AS recipient,
+                 EXISTS (SELECT 1 FROM dbo.UndoRepatAssetActionImport i WHERE i."OwnerClientID" = l.CompositeOwnerClientID) AS undoimport
           FROM dbo.SalesOrderLine l
           WHERE l.RepatAssetStatusID IS NOT NULL AND ($1 IS NULL OR l.CompositeOwnerClientID = $1)
           GROUP BY l.CompositeOwnerClientID) s

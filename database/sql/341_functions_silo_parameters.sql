@@ -284,10 +284,16 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatriationtransferlist_row" LANGUAGE 
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/ServiceItem
+-- Silos/ServiceItem: the step with the Fields its editors read (its full name is the step's name, as its processing
+-- steps take it; what its step type allows; whether an asset's step of it was processed).
+CREATE TYPE dbo."usp_getserviceitem_row" AS ("serviceitemid" integer, "servicecontractid" integer, "serviceitemname" text, "serviceitemtypeid" integer, "hassoftwarecode" boolean, "isautodestructionapprovedoncriticalfail" boolean, "istestresultdiff" boolean, "maxtestresultdiff" numeric, "mintestresultdiff" numeric, "isactive" boolean, "invoicelinetypeid" integer, "fromservicecontractid" integer, "sortorder" integer, "serviceitemfullname" text, "canhavesoftwarecode" boolean, "canhavetestresultdiff" boolean, "hasprocessedassetserviceitem" boolean);
 CREATE FUNCTION dbo."usp_getserviceitem"("serviceitemid" integer DEFAULT NULL)
-RETURNS SETOF dbo."serviceitem" LANGUAGE sql STABLE AS $$
-    SELECT t.* FROM dbo."serviceitem" t
+RETURNS SETOF dbo."usp_getserviceitem_row" LANGUAGE sql STABLE AS $$
+    SELECT t.serviceitemid, t.servicecontractid, t.serviceitemname, t.serviceitemtypeid, t.hassoftwarecode, t.isautodestructionapprovedoncriticalfail,
+           t.istestresultdiff, t.maxtestresultdiff, t.mintestresultdiff, t.isactive, t.invoicelinetypeid, t.fromservicecontractid, t.sortorder,
+           t.serviceitemname, coalesce(y.canhavesoftwarecode, false), coalesce(y.canhavetestresultdiff, false),
+           EXISTS (SELECT 1 FROM dbo.assetserviceitem s WHERE s.serviceitemid = t.serviceitemid AND s.processeddatetime IS NOT NULL)
+    FROM dbo."serviceitem" t LEFT JOIN dbo.serviceitemtype y ON y.serviceitemtypeid = t.serviceitemtypeid
     WHERE ($1 IS NULL OR t."serviceitemid" = $1)
     ORDER BY t."serviceitemid"
 $$;

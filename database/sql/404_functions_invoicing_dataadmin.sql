@@ -58,3 +58,33 @@ RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_list_row" LANGUAGE sql STAB
     WHERE ($1 IS NULL OR t.invoicetypeid = $1)
     ORDER BY t.sortorder NULLS LAST, t.debitcreditinvoicelinetypeid
 $$;
+
+-- Silos/ClientAsset_TorviNo_ImportCount (Import TorviNo Limited Assets' commit asks first): what the commit would do with
+-- the valid rows: the client's serial numbers it adds, those whose asset type it changes; it deletes none.
+CREATE TYPE dbo."usp_getclientasset_torvino_importcount_row" AS ("addcount" integer, "deletecount" integer, "updatecount" integer);
+CREATE FUNCTION dbo.usp_GetClientAsset_TorviNo_ImportCount()
+RETURNS SETOF dbo."usp_getclientasset_torvino_importcount_row" LANGUAGE sql STABLE AS $$
+    SELECT count(*) FILTER (WHERE a.clientassetid IS NULL)::int, 0,
+           count(*) FILTER (WHERE a.clientassetid IS NOT NULL AND a.assettypeid IS DISTINCT FROM t.assettypeid)::int
+    FROM dbo.clientassetimport_torvino i
+    LEFT JOIN dbo.assettype t ON upper(t.assettypename) = upper(i."AssetType")
+    LEFT JOIN dbo.clientasset a ON a.clientid = i."ClientID" AND upper(a.assetserialno) = upper(i."SerialNumber")
+    WHERE i."IsValid"
+$$;
+
+-- Silos/ClientAsset_SummaryList (Asset Owner Summary): the clients' assets counted per client, asset type, model and
+-- manufacturer, by the filters given.
+CREATE TYPE dbo."usp_getclientasset_summarylist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientassetcount" integer, "clientid" integer, "clientname" text, "manufacturerid" integer, "manufacturername" text);
+CREATE FUNCTION dbo.usp_GetClientAsset_SummaryList(AssetModelID integer DEFAULT NULL, AssetTypeID integer DEFAULT NULL,
+        ClientID integer DEFAULT NULL, ManufacturerID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientasset_summarylist_row" LANGUAGE sql STABLE AS $$
+    SELECT t.assetmodelid, (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.assetmodelid),
+           t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid), count(*)::int,
+           t.clientid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.clientid),
+           t.manufacturerid, (SELECT x.manufacturername FROM dbo.manufacturer x WHERE x.manufacturerid = t.manufacturerid)
+    FROM dbo.clientasset t
+    WHERE ($1 IS NULL OR t.assetmodelid = $1) AND ($2 IS NULL OR t.assettypeid = $2) AND ($3 IS NULL OR t.clientid = $3)
+      AND ($4 IS NULL OR t.manufacturerid = $4)
+    GROUP BY t.clientid, t.assettypeid, t.assetmodelid, t.manufacturerid
+    ORDER BY 7, 4, 2
+$$;
