@@ -246,7 +246,7 @@ Namespace SalesOrderLine_RepatSummary.List
 			Dim dispatchDestructionItem As New DropDownButtonMenuItem("GRID_VIEWSALESORDERLINE_REPATASSETDISPATCHDESTRUCTIONBUTTON", "Repat Assets (Dispatch and Destruction) >>", Nothing, "GridDropdownButton", "Asset Repatriation",
 				False, False, DropDownButtonMenuItemType.Standard, Nothing, Grid_Columns.HasDispatchAndDestruction)
 			Dim repatBreakdownItem As New DropDownButtonMenuItem("GRID_VIEWSALESORDERLINE_REPATBREAKDOWNBUTTON", "Repat Asset Breakdown >>", Nothing, "GridDropdownButton", "Asset Repatriation",
-				True, False, DropDownButtonMenuItemType.Standard, Nothing, Nothing)
+				True, False, DropDownButtonMenuItemType.Standard, Nothing, Grid_Columns.IsNotIndustryList)
 			' This item uses the "Clients" group and is tied to IsNotIndustryList. It is the only
 			' item that opens owner details.
 			Dim editClientItem As New DropDownButtonMenuItem("GRID_EDITCLIENTBUTTON", "Owner Details >>", Nothing, "GridDropdownButton", "Clients",
