@@ -6373,31 +6373,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ServiceItemFailureCategory
-CREATE TYPE dbo."usp_getserviceitemfailurecategory_row" AS ("failurecategoryid" integer, "failuretypeid" integer, "isrepairable" boolean, "iswarranty" boolean, "serviceitemfailurecategoryid" integer, "serviceitemid" integer, "warrantyyear" integer, "serviceitemtypeid" integer, "serviceitemfullname" text, "hasprocessedassetserviceitem" boolean, "isactive" boolean, "servicecontractid" integer, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean, "isphotoreqonnonrepairablefailure" boolean);
-CREATE FUNCTION dbo."usp_getserviceitemfailurecategory"("serviceitemfailurecategoryid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getserviceitemfailurecategory_row" LANGUAGE sql STABLE AS $$
-    SELECT t."failurecategoryid",
-           t."failuretypeid",
-           t."isrepairable",
-           t."iswarranty",
-           t."serviceitemfailurecategoryid",
-           t."serviceitemid",
-           t."warrantyyear",
-           t."serviceitemtypeid",
-           t."serviceitemfullname",
-           t."hasprocessedassetserviceitem",
-           t."isactive",
-           t."servicecontractid",
-           t."isinvoiceasmajorrepair",
-           t."isinvoiceaspaintrepairboss",
-           t."isinvoiceaspaintrepaircannister",
-           t."isphotoreqonnonrepairablefailure"
-    FROM dbo."serviceitemfailurecategory" t
-    WHERE ($1 IS NULL OR t."serviceitemfailurecategoryid" = $1)
-    ORDER BY t."serviceitemfailurecategoryid"
-$$;
-
--- Silos/ServiceItemFailureCategory
 CREATE FUNCTION dbo."usp_saveserviceitemfailurecategory"("failurecategoryid" integer DEFAULT NULL, "failuretypeid" integer DEFAULT NULL, "isrepairable" boolean DEFAULT NULL, "iswarranty" boolean DEFAULT NULL, INOUT "serviceitemfailurecategoryid" integer DEFAULT NULL, "serviceitemid" integer DEFAULT NULL, "warrantyyear" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "isphotoreqonnonrepairablefailure" boolean DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column

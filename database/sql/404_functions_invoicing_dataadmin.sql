@@ -88,3 +88,17 @@ RETURNS SETOF dbo."usp_getclientasset_summarylist_row" LANGUAGE sql STABLE AS $$
     GROUP BY t.clientid, t.assettypeid, t.assetmodelid, t.manufacturerid
     ORDER BY 7, 4, 2
 $$;
+
+-- Silos/ServiceItemFailureCategory (Service Step Failure Category): a step's failure category with its step's name, type
+-- and contract, as the step has them.
+CREATE TYPE dbo."usp_getserviceitemfailurecategory_row" AS ("failurecategoryid" integer, "failuretypeid" integer, "isrepairable" boolean, "iswarranty" boolean, "serviceitemfailurecategoryid" integer, "serviceitemid" integer, "warrantyyear" integer, "serviceitemtypeid" integer, "serviceitemfullname" text, "hasprocessedassetserviceitem" boolean, "isactive" boolean, "servicecontractid" integer, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean, "isphotoreqonnonrepairablefailure" boolean);
+CREATE FUNCTION dbo.usp_GetServiceItemFailureCategory(ServiceItemFailureCategoryID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getserviceitemfailurecategory_row" LANGUAGE sql STABLE AS $$
+    SELECT t.failurecategoryid, t.failuretypeid, t.isrepairable, t.iswarranty, t.serviceitemfailurecategoryid, t.serviceitemid,
+           t.warrantyyear, coalesce(i.serviceitemtypeid, t.serviceitemtypeid), coalesce(i.serviceitemname, t.serviceitemfullname),
+           t.hasprocessedassetserviceitem, t.isactive, coalesce(i.servicecontractid, t.servicecontractid), t.isinvoiceasmajorrepair,
+           t.isinvoiceaspaintrepairboss, t.isinvoiceaspaintrepaircannister, t.isphotoreqonnonrepairablefailure
+    FROM dbo.serviceitemfailurecategory t LEFT JOIN dbo.serviceitem i ON i.serviceitemid = t.serviceitemid
+    WHERE ($1 IS NULL OR t.serviceitemfailurecategoryid = $1)
+    ORDER BY t.serviceitemfailurecategoryid
+$$;
