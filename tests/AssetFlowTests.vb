@@ -232,6 +232,20 @@ Public Class AssetFlowScreensTests
     Assert.NotNull(_dal.AssetServiceItem_List.Get(Nothing, line.ReturnValue).Data.Rows(0).Field(Of String)(Silos.AssetServiceItem_List.Fields.PROCESSEDTEXT))
   End Sub
 
+  ''' <summary>A service step's Add Failure Category (Service Contract Details) opens for that step, named by it.</summary>
+  <Fact>
+  Public Sub ServiceStepsAddFailureCategoryOpensForTheStep()
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim contract = _dal.ServiceContract.Save(3, Nothing, True, Nothing, Nothing, "SFC " & tag, 3, False, Nothing, True)
+    Dim stepID = _dal.ServiceItem.Save(contract.ReturnValue, Nothing, "Visual " & tag, 1, False, False, False, Nothing, Nothing, True, Nothing).ReturnValue
+    Dim dialog = OpenDialog(Of GALROREN.Main.Screens.ServiceItemFailureCategory.Editor.Fields)(GetType(GALROREN.Main.Screens.ServiceItemFailureCategory.Editor.Configuration),
+                   New GALROREN.Main.Screens.ServiceItemFailureCategory.Editor.SpawnParameters With {.ServiceItemID = stepID})
+    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.ServiceItemFailureCategory.Editor.Fields)
+    Assert.Equal("Visual " & tag, Ui.OnUI(dialog, Function() fields.ServiceItemFullName))
+    dialog.BeginInvoke(New Action(Sub() fields.MainCancelButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "the failure category editor to close")
+  End Sub
+
   ''' <summary>Add Stock Cage takes its consignment client and tick boxes; ticking Internal Use Only locks the asset type.</summary>
   <Fact>
   Public Sub AddStockCageTakesItsClientAndTickBoxes()

@@ -153,4 +153,70 @@ Public Class InvoicingTests
     Assert.Equal("Closed", dal.ClientInvoiceQuery_List.Get(invoiceId).Data.Rows(0).Field(Of String)("ClientInvoiceQueryStatusName"))
   End Sub
 
+  ''' <summary>Debit &amp; Credit Line Types: a new type goes last in its invoice type's order with who saved it; the ^
+  ''' button's two sort orders, saved, list the types in their new order.</summary>
+  <Fact>
+  Public Sub NewLineTypeGoesLastInItsInvoiceTypeAndTheListFollowsTheSavedOrder()
+    Dim dal = OpenDataLayer(_db)
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim ids = {"A", "B"}.Select(Function(n) CInt(dal.DebitCreditInvoiceLineType.Save(Nothing, 5, False, $"Fee {n} {tag}", Nothing).ReturnValue)).ToArray()
+    Dim listed = Function() dal.DebitCreditInvoiceLineType_List.Get(5).Data.AsEnumerable().Where(Function(r) r.Field(Of String)("LINETYPENAME").EndsWith(tag)).ToList()
+    Dim rows = listed()
+    Assert.Equal(ids, rows.Select(Function(r) r.Field(Of Integer)("DEBITCREDITINVOICELINETYPEID")))
+    Dim orders = rows.Select(Function(r) r.Field(Of Integer)("SORTORDER")).ToArray()
+    Assert.Equal(orders(0) + 1, orders(1))
+    Assert.Equal("DA", rows(1).Field(Of String)("LASTUPDATEDBYUSERINITALS"))
+
+    Assert.True(dal.DebitCreditInvoiceLineType_SortOrder.Save(ids(1), orders(0)).Success)
+    Assert.True(dal.DebitCreditInvoiceLineType_SortOrder.Save(ids(0), orders(1)).Success)
+    dal.ExpireAllCache()
+    Assert.Equal(ids.Reverse(), listed().Select(Function(r) r.Field(Of Integer)("DEBITCREDITINVOICELINETYPEID")))
+  End Sub
+
+End Class
+
+' Client Statements/Invoices and Invoiceable Activity driven in the logged-in program's window (LoggedInWindow of
+' SecurityScreensTests), as their buttons and rows open them.
+<Collection("database")>
+Public Class InvoicingScreensTests
+  Implements IClassFixture(Of LoggedInWindow)
+
+  Private ReadOnly _db As DatabaseFixture
+  Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+
+  Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    window.LogIn(db)
+    _db = db
+    _form = window.Form
+  End Sub
+
+  ''' <summary>Add Manual Statement saves a statement for the client chosen and opens that statement in its Details.</summary>
+  <Fact>
+  Public Sub AddManualStatementOpensTheNewStatementInItsDetails()
+    Dim clientId = CInt(Scalar(_db, "INSERT INTO dbo.Client (ClientName, IsActive) VALUES ('Manual statement client', true) RETURNING ClientID"))
+    GALROREN.Common.Helpers.APSV.DataLayer.ExpireAllCache()
+    Dim list = Ui.OpenScreen(Of GALROREN.Main.Screens.ClientInvoice.List.Fields)(_form, Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.ClientInvoice.List.Configuration), New GALROREN.Main.Screens.ClientInvoice.List.SpawnParameters, False))
+    Dim dialog = Ui.OpenDialog(Of GALROREN.Main.Screens.ClientInvoice_Manual.Editor.Fields)(_form, Sub() list.AddClientInvoice_ManualButton.ButtonControl.PerformClick())
+    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.ClientInvoice_Manual.Editor.Fields)
+    Ui.OnUI(dialog, Function()
+                      fields.ClientIDComboBox.SelectedValue = clientId
+                      Return True
+                    End Function)
+    dialog.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
+
+    Dim details = Ui.OpenScreen(Of GALROREN.Main.Screens.ClientInvoice.Details.Fields)(_form)
+    Assert.Equal(CInt(Scalar(_db, "SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE ClientID = @p0", clientId)), Ui.OnUI(_form, Function() details.ClientInvoiceID))
+    Assert.Equal("Manual statement client", Ui.OnUI(_form, Function() CStr(details.ClientNameTextBox.Value)))
+  End Sub
+
+  ''' <summary>The activity breakdown of a Gas Regulator row of the Domestic Regulator model (the model the Gas Regulator
+  ''' check-in gives) opens filtered by that model.</summary>
+  <Fact>
+  Public Sub BreakdownOfADomesticRegulatorRowIsFilteredByItsModel()
+    Dim domesticRegulator = CInt(Constants.Enums.AssetModel.DomesticRegulator)
+    Dim breakdown = Ui.OpenScreen(Of GALROREN.Main.Screens.ClientInvoiceLine.List.Fields)(_form, Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.ClientInvoiceLine.List.Configuration),
+                      New GALROREN.Main.Screens.ClientInvoiceLine.List.SpawnParameters With {.AssetTypeID = CInt(Constants.Enums.AssetType.GasRegulator), .AssetModelID = domesticRegulator}, False))
+    Assert.Equal(domesticRegulator, Ui.OnUI(_form, Function() breakdown.AssetModelIDFilterComboBox.SelectedValue))
+  End Sub
+
 End Class

@@ -275,4 +275,50 @@ Public Class OrdersTests
     Assert.Equal("Kay Contact", shown.Field(Of String)("KeyContactName"))
   End Sub
 
+  ''' <summary>Asset Owner Summary lists the TorviNo client and a client with client assets, not another; the TorviNo
+  ''' import, bulk-copied as its editor does, is pending on the client, counts what its commit adds, and once committed the
+  ''' summary counts the client's assets per asset type.</summary>
+  <Fact>
+  Public Sub AssetOwnerSummaryListsTheTorviNoClientWhoseImportFillsItsLibrary()
+    Dim dal = OpenDataLayer(_db)
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim torviNo = CInt(Scalar(_db, "INSERT INTO dbo.Client (ClientName) VALUES ('TorviNo Limited ' || @p0) RETURNING ClientID", tag))
+    Dim library = NewOrder(_db, "Library " & tag).ClientID
+    Scalar(_db, "INSERT INTO dbo.ClientAsset (ClientID, AssetSerialNo, AssetTypeID) VALUES (@p0, 'LIB-' || @p0, 1)", library)
+    Dim other = NewOrder(_db, "No library " & tag).ClientID
+    Dim listed = dal.Client_SimpleList.Get(HasClientAssetImport:=True).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("ClientID")).ToList()
+    Assert.Contains(torviNo, listed)
+    Assert.Contains(library, listed)
+    Assert.DoesNotContain(other, listed)
+    Assert.True(dal.Client.Get(torviNo).GetSingleValue(Of Boolean)(Silos.Client.Fields.ISTORVINO))
+
+    Assert.True(dal.ClientAssetImport_TorviNo_Delete.Execute().Success)
+    Scalar(_db, "INSERT INTO dbo.ClientAssetImport_TorviNo (""RowNo"", ""SerialNumber"", ""AssetType"", ""ClientID"") VALUES (2, 'TV1-' || @p1, 'Gas Meter', @p0), (3, 'TV2-' || @p1, 'Gas Meter', @p0)", torviNo, tag)
+    Assert.True(dal.ClientAssetImport_TorviNo_Validate.Execute().Success)
+    Assert.True(dal.Client.Get(torviNo).GetSingleValue(Of Boolean)(Silos.Client.Fields.HASCLIENTASSETIMPORT_TORVINO))
+    Assert.Equal(2, dal.ClientAsset_TorviNo_ImportCount.Get().Data.Rows(0).Field(Of Integer)("ADDCOUNT"))
+    Assert.True(dal.ClientAssetImport_TorviNo_Commit.Execute().Success)
+    dal.ExpireAllCache()
+    Dim summary = dal.ClientAsset_SummaryList.Get(ClientID:=torviNo).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal({"Gas Meter", "2"}, {summary.Field(Of String)("ASSETTYPENAME"), CStr(summary.Field(Of Integer)("CLIENTASSETCOUNT"))})
+  End Sub
+
+  ''' <summary>Repat Assets: an owner's row offers the undo import until it has one in progress; the Industry List row
+  ''' (lines of no owner) offers neither.</summary>
+  <Fact>
+  Public Sub UndoImportIsAnOwnersNotTheIndustryLists()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Repat owner " & Guid.NewGuid().ToString("N"))
+    Scalar(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, CompositeOwnerClientID, RepatAssetStatusID) VALUES (@p0, 'UNDO-' || @p0, @p1, 2), (@p0, 'IND-' || @p0, NULL, 4)", order.SalesOrderID, order.ClientID)
+    Dim flags = Function(owner As Integer?) As Boolean()
+                  dal.ExpireAllCache()
+                  Dim row = dal.SalesOrderLine_RepatSummaryList.Get().Data.AsEnumerable().Single(Function(r) Equals(r.Field(Of Integer?)("COMPOSITEOWNERCLIENTID"), owner))
+                  Return {row.Field(Of Boolean)("HASNOUNDOREPATASSETACTIONIMPORTINPROGRESS"), row.Field(Of Boolean)("HASUNDOREPATASSETACTIONIMPORTINPROGRESS")}
+                End Function
+    Assert.Equal({True, False}, flags(order.ClientID))
+    Assert.Equal({False, False}, flags(Nothing))
+    Scalar(_db, "INSERT INTO dbo.UndoRepatAssetActionImport (""RowNo"", ""AssetSerialNo"", ""OwnerClientID"") VALUES (2, 'UNDO-' || @p0, @p1)", order.SalesOrderID, order.ClientID)
+    Assert.Equal({False, True}, flags(order.ClientID))
+  End Sub
+
 End Class

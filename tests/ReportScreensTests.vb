@@ -126,4 +126,14 @@ Public Class ReportScreensTests
     Assert.DoesNotContain("CU", initials)
   End Sub
 
+  ''' <summary>Asset Storage Report: each line shows its asset's status as it stands (RPT-A Processing Complete after its
+  ''' steps), in the grid and in the summary by status.</summary>
+  <Fact>
+  Public Sub AssetStorageShowsEachAssetsStatus()
+    Dim order = ProcessedOrder()
+    Dim rows = _dal.AssetStorage_List.Get(Date.Today, Date.Today, ConsignmentClientID:=order.ClientID).Data.AsEnumerable()
+    Assert.Equal("Processing Complete", rows.Single(Function(r) r.Field(Of String)("AssetSerialNo") = "RPT-A").Field(Of String)("AssetStatusName"))
+    Assert.All(_dal.AssetStorage_SummaryList.Get(Date.Today, Date.Today, ConsignmentClientID:=order.ClientID).Data.AsEnumerable(), Sub(r) Assert.NotNull(r.Field(Of String)("AssetStatusName")))
+  End Sub
+
 End Class

@@ -80,6 +80,17 @@ Public Module Ui
     Next
   End Function
 
+  ''' <summary>Opens a screen as its menu, button or row does (none: one a button opened) and waits for it in the dock.</summary>
+  Public Function OpenScreen(Of TFields)(form As RalnoRo.WinForms.Base.MainForm, Optional open As Action = Nothing) As TFields
+    If open IsNot Nothing Then form.Invoke(open)
+    Dim fields As Object = Nothing
+    WaitUntil(Function() OnUI(form, Function()
+                                      fields = TryCast(form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)?.Configuration.Fields
+                                      Return TypeOf fields Is TFields
+                                    End Function), GetType(TFields).FullName)
+    Return CType(fields, TFields)
+  End Function
+
   ''' <summary>Opens a dialog as its menu or list does (modal, so not waited on) and waits until it shows.</summary>
   Public Function OpenDialog(Of TFields)(form As Control, open As Action) As RalnoRo.WinForms.Layout.Screens.DialogForm
     form.BeginInvoke(open)
@@ -301,17 +312,7 @@ Public Class SecurityScreensTests
 
   ''' <summary>Clicks a menu item and waits for its screen in the dock.</summary>
   Private Function OpenScreen(Of TFields)(menuItem As String) As TFields
-    OnUI(_form, Function()
-                  OpenMenuItem(menuItem)
-                  Return True
-                End Function)
-    Dim fields As Object = Nothing
-    WaitUntil(Function() OnUI(_form, Function()
-                                       Dim window = TryCast(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)
-                                       fields = window?.Configuration.Fields
-                                       Return TypeOf fields Is TFields
-                                     End Function), menuItem)
-    Return CType(fields, TFields)
+    Return Ui.OpenScreen(Of TFields)(_form, Sub() OpenMenuItem(menuItem))
   End Function
 
   Private Sub OpenMenuItem(menuItem As String)

@@ -92,16 +92,7 @@ Public Class StocktakeTests
   End Sub
 
   Private Function OpenScreen(Of TFields)(configuration As Type, spawn As RalnoRo.WinForms.Interfaces.ISpawnParameters) As TFields
-    Ui.OnUI(_form, Function()
-                     App.MainForm.OpenScreen(configuration, spawn, False)
-                     Return True
-                   End Function)
-    Dim fields As Object = Nothing
-    Ui.WaitUntil(Function() Ui.OnUI(_form, Function()
-                                             fields = TryCast(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)?.Configuration.Fields
-                                             Return TypeOf fields Is TFields
-                                           End Function), configuration.FullName)
-    Return CType(fields, TFields)
+    Return Ui.OpenScreen(Of TFields)(_form, Sub() App.MainForm.OpenScreen(configuration, spawn, False))
   End Function
 
   ''' <summary>Opens a dialog by a screen's button (or a call as the screen makes it) and waits for its fields.</summary>
