@@ -304,15 +304,15 @@ Public Class OrdersTests
   End Sub
 
   ''' <summary>Repat Assets: an owner's row offers the undo import until it has one in progress; the Industry List row
-  ''' (lines of no owner) offers neither.</summary>
+  ''' (lines of no owner) offers neither. Both rows' lines wait for their suggested-owner mail, the rows the list asks for.</summary>
   <Fact>
   Public Sub UndoImportIsAnOwnersNotTheIndustryLists()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Repat owner " & Guid.NewGuid().ToString("N"))
-    Scalar(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, CompositeOwnerClientID, RepatAssetStatusID) VALUES (@p0, 'UNDO-' || @p0, @p1, 2), (@p0, 'IND-' || @p0, NULL, 4)", order.SalesOrderID, order.ClientID)
+    Scalar(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, CompositeOwnerClientID, RepatAssetStatusID) VALUES (@p0, 'UNDO-' || @p0, @p1, 1), (@p0, 'IND-' || @p0, NULL, 1)", order.SalesOrderID, order.ClientID)
     Dim flags = Function(owner As Integer?) As Boolean()
                   dal.ExpireAllCache()
-                  Dim row = dal.SalesOrderLine_RepatSummaryList.Get().Data.AsEnumerable().Single(Function(r) Equals(r.Field(Of Integer?)("COMPOSITEOWNERCLIENTID"), owner))
+                  Dim row = dal.SalesOrderLine_RepatSummaryList.Get(Nothing, True).Data.AsEnumerable().Single(Function(r) Equals(r.Field(Of Integer?)("COMPOSITEOWNERCLIENTID"), owner))
                   Return {row.Field(Of Boolean)("HASNOUNDOREPATASSETACTIONIMPORTINPROGRESS"), row.Field(Of Boolean)("HASUNDOREPATASSETACTIONIMPORTINPROGRESS")}
                 End Function
     Assert.Equal({True, False}, flags(order.ClientID))
