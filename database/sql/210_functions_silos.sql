@@ -1092,34 +1092,6 @@ $$;
 -- ClientAsset
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientAsset_SummaryList
-CREATE TYPE dbo."usp_getclientasset_summarylist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "clientassetcount" integer, "clientid" integer, "clientname" text, "manufacturerid" integer, "manufacturername" text);
-CREATE FUNCTION dbo."usp_getclientasset_summarylist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientasset_summarylist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientassetcount",
-           t."clientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."manufacturerid",
-           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid")
-    FROM dbo."clientasset" t
-    ORDER BY t."clientassetid"
-$$;
-
--- Silos/ClientAsset_TorviNo_ImportCount
-CREATE TYPE dbo."usp_getclientasset_torvino_importcount_row" AS ("addcount" integer, "deletecount" integer, "updatecount" integer);
-CREATE FUNCTION dbo."usp_getclientasset_torvino_importcount"()
-RETURNS SETOF dbo."usp_getclientasset_torvino_importcount_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addcount",
-           t."deletecount",
-           t."updatecount"
-    FROM dbo."clientasset" t
-    ORDER BY t."clientassetid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientAssetImport
 -- ----------------------------------------------------------------------------------------------------
@@ -2700,53 +2672,11 @@ RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_row" LANGUAGE sql STABLE AS
 $$;
 
 -- Silos/DebitCreditInvoiceLineType
-CREATE FUNCTION dbo."usp_savedebitcreditinvoicelinetype"(INOUT "debitcreditinvoicelinetypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "isncrrefreq" boolean DEFAULT NULL, "linetypename" text DEFAULT NULL, "nominalcodeid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."debitcreditinvoicelinetype" AS t ("invoicetypeid", "isncrrefreq", "linetypename", "nominalcodeid") VALUES ($2, coalesce($3, false), $4, $5) RETURNING t."debitcreditinvoicelinetypeid" INTO "usp_savedebitcreditinvoicelinetype"."debitcreditinvoicelinetypeid";
-    ELSE
-        UPDATE dbo."debitcreditinvoicelinetype" AS t SET "invoicetypeid" = $2, "isncrrefreq" = coalesce($3, false), "linetypename" = $4, "nominalcodeid" = $5 WHERE t."debitcreditinvoicelinetypeid" = $1;
-    END IF;
-END $$;
-
--- Silos/DebitCreditInvoiceLineType
 CREATE FUNCTION dbo."usp_deletedebitcreditinvoicelinetype"("debitcreditinvoicelinetypeid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     DELETE FROM dbo."debitcreditinvoicelinetype" t WHERE t."debitcreditinvoicelinetypeid" = $1;
-END $$;
-
--- Silos/DebitCreditInvoiceLineType_List
-CREATE TYPE dbo."usp_getdebitcreditinvoicelinetype_list_row" AS ("debitcreditinvoicelinetypeid" integer, "invoicetypeid" integer, "invoicetypename" text, "isncrrefreq" boolean, "lastupdatedbyuserinitals" text, "linetypename" text, "sortorder" integer, "nominalcode" text, "lastupdateddatetime" timestamp);
-CREATE FUNCTION dbo."usp_getdebitcreditinvoicelinetype_list"("invoicetypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdebitcreditinvoicelinetype_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."debitcreditinvoicelinetypeid",
-           t."invoicetypeid",
-           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
-           t."isncrrefreq",
-           t."lastupdatedbyuserinitals",
-           t."linetypename",
-           t."sortorder",
-           t."nominalcode",
-           t."lastupdateddatetime"
-    FROM dbo."debitcreditinvoicelinetype" t
-    WHERE ($1 IS NULL OR t."invoicetypeid" = $1)
-    ORDER BY t."debitcreditinvoicelinetypeid"
-$$;
-
--- Silos/DebitCreditInvoiceLineType_SortOrder
-CREATE FUNCTION dbo."usp_savedebitcreditinvoicelinetype_sortorder"(INOUT "debitcreditinvoicelinetypeid" integer DEFAULT NULL, "sortorder" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."debitcreditinvoicelinetype" AS t ("sortorder") VALUES ($2) RETURNING t."debitcreditinvoicelinetypeid" INTO "usp_savedebitcreditinvoicelinetype_sortorder"."debitcreditinvoicelinetypeid";
-    ELSE
-        UPDATE dbo."debitcreditinvoicelinetype" AS t SET "sortorder" = $2 WHERE t."debitcreditinvoicelinetypeid" = $1;
-    END IF;
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
@@ -6360,31 +6290,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ServiceItemFailureCategory
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ServiceItemFailureCategory
-CREATE TYPE dbo."usp_getserviceitemfailurecategory_row" AS ("failurecategoryid" integer, "failuretypeid" integer, "isrepairable" boolean, "iswarranty" boolean, "serviceitemfailurecategoryid" integer, "serviceitemid" integer, "warrantyyear" integer, "serviceitemtypeid" integer, "serviceitemfullname" text, "hasprocessedassetserviceitem" boolean, "isactive" boolean, "servicecontractid" integer, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean, "isphotoreqonnonrepairablefailure" boolean);
-CREATE FUNCTION dbo."usp_getserviceitemfailurecategory"("serviceitemfailurecategoryid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getserviceitemfailurecategory_row" LANGUAGE sql STABLE AS $$
-    SELECT t."failurecategoryid",
-           t."failuretypeid",
-           t."isrepairable",
-           t."iswarranty",
-           t."serviceitemfailurecategoryid",
-           t."serviceitemid",
-           t."warrantyyear",
-           t."serviceitemtypeid",
-           t."serviceitemfullname",
-           t."hasprocessedassetserviceitem",
-           t."isactive",
-           t."servicecontractid",
-           t."isinvoiceasmajorrepair",
-           t."isinvoiceaspaintrepairboss",
-           t."isinvoiceaspaintrepaircannister",
-           t."isphotoreqonnonrepairablefailure"
-    FROM dbo."serviceitemfailurecategory" t
-    WHERE ($1 IS NULL OR t."serviceitemfailurecategoryid" = $1)
-    ORDER BY t."serviceitemfailurecategoryid"
-$$;
 
 -- Silos/ServiceItemFailureCategory
 CREATE FUNCTION dbo."usp_saveserviceitemfailurecategory"("failurecategoryid" integer DEFAULT NULL, "failuretypeid" integer DEFAULT NULL, "isrepairable" boolean DEFAULT NULL, "iswarranty" boolean DEFAULT NULL, INOUT "serviceitemfailurecategoryid" integer DEFAULT NULL, "serviceitemid" integer DEFAULT NULL, "warrantyyear" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "isphotoreqonnonrepairablefailure" boolean DEFAULT NULL)
