@@ -507,17 +507,6 @@ RETURNS SETOF dbo."usp_getassetmodel_byservicecontract_row" LANGUAGE sql STABLE 
 $$;
 
 -- Silos/AssetModel_ForeignAssetDecisionInProgress
-CREATE TYPE dbo."usp_getassetmodel_foreignassetdecisioninprogress_row" AS ("assetmodelfullname" text, "assetmodelid" integer, "assettypeid" integer, "clientid" integer);
-CREATE FUNCTION dbo."usp_getassetmodel_foreignassetdecisioninprogress"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetmodel_foreignassetdecisioninprogress_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelfullname",
-           t."assetmodelid",
-           t."assettypeid",
-           t."clientid"
-    FROM dbo."assetmodel" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-    ORDER BY t."assetmodelid"
-$$;
 
 -- Silos/AssetModel_InclAllModels
 CREATE TYPE dbo."usp_getassetmodel_inclallmodels_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "isactive" boolean);
@@ -562,17 +551,6 @@ BEGIN
 END $$;
 
 -- Silos/AssetModel_RepatAssetDecisionInProgress
-CREATE TYPE dbo."usp_getassetmodel_repatassetdecisioninprogress_row" AS ("assetmodelfullname" text, "assetmodelid" integer, "assettypeid" integer, "clientid" integer);
-CREATE FUNCTION dbo."usp_getassetmodel_repatassetdecisioninprogress"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetmodel_repatassetdecisioninprogress_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelfullname",
-           t."assetmodelid",
-           t."assettypeid",
-           t."clientid"
-    FROM dbo."assetmodel" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-    ORDER BY t."assetmodelid"
-$$;
 
 -- Silos/AssetModel_SimpleList
 CREATE TYPE dbo."usp_getassetmodel_simplelist_row" AS ("assetmodelid" integer, "assettypeid" integer, "hasmoduleserialno" boolean, "assetmodelname" text, "isactive" boolean);
@@ -938,15 +916,6 @@ BEGIN
 END $$;
 
 -- Silos/AssetType_ForeignAssetDecisionInProgress
-CREATE TYPE dbo."usp_getassettype_foreignassetdecisioninprogress_row" AS ("assettypefullname" text, "assettypeid" integer, "clientid" integer);
-CREATE FUNCTION dbo."usp_getassettype_foreignassetdecisioninprogress"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassettype_foreignassetdecisioninprogress_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypefullname",
-           t."assettypeid",
-           t."clientid"
-    FROM dbo."assettype" t
-    ORDER BY t."assettypeid"
-$$;
 
 -- Silos/AssetType_MergeDuplicate
 CREATE FUNCTION dbo."usp_processassettype_mergeduplicate"(INOUT "assettypeid" integer DEFAULT NULL, "newassettypeid" integer DEFAULT NULL)
@@ -962,15 +931,6 @@ BEGIN
 END $$;
 
 -- Silos/AssetType_RepatAssetDecisionInProgress
-CREATE TYPE dbo."usp_getassettype_repatassetdecisioninprogress_row" AS ("assettypefullname" text, "assettypeid" integer, "clientid" integer);
-CREATE FUNCTION dbo."usp_getassettype_repatassetdecisioninprogress"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassettype_repatassetdecisioninprogress_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypefullname",
-           t."assettypeid",
-           t."clientid"
-    FROM dbo."assettype" t
-    ORDER BY t."assettypeid"
-$$;
 
 -- Silos/AssetType_SimpleList
 CREATE TYPE dbo."usp_getassettype_simplelist_row" AS ("assettypeid" integer, "assettypename" text);
@@ -2306,15 +2266,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ConsignmentClient_RepatAssetDecisionInProgress
-CREATE TYPE dbo."usp_getconsignmentclient_repatassetdecisioninprogress_row" AS ("clientid" integer, "consignmentclientfullname" text, "consignmentclientid" integer);
-CREATE FUNCTION dbo."usp_getconsignmentclient_repatassetdecisioninprogress"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getconsignmentclient_repatassetdecisioninprogress_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."consignmentclientfullname",
-           t."consignmentclientid"
-    FROM dbo."consignmentclient" t
-    ORDER BY t."consignmentclientid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- Contact
@@ -4668,30 +4619,8 @@ RETURNS SETOF dbo."usp_getsalesorder_add_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/SalesOrder_ConsignmentRecipientList
-CREATE TYPE dbo."usp_getsalesorder_consignmentrecipientlist_row" AS ("displayname" text, "emailaddress" text, "iscc" boolean, "salesorderid" integer);
-CREATE FUNCTION dbo."usp_getsalesorder_consignmentrecipientlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_consignmentrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."displayname",
-           t."emailaddress",
-           t."iscc",
-           t."salesorderid"
-    FROM dbo."salesorder" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderid"
-$$;
 
 -- Silos/SalesOrder_OriginatorRecipientList
-CREATE TYPE dbo."usp_getsalesorder_originatorrecipientlist_row" AS ("displayname" text, "emailaddress" text, "iscc" boolean, "salesorderid" integer);
-CREATE FUNCTION dbo."usp_getsalesorder_originatorrecipientlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_originatorrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."displayname",
-           t."emailaddress",
-           t."iscc",
-           t."salesorderid"
-    FROM dbo."salesorder" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderid"
-$$;
 
 -- Silos/SalesOrder_Report
 CREATE TYPE dbo."usp_getsalesorder_report_row" AS ("actualdeliverydatetime" timestamp, "consignmentclientname" text, "isnonconforming" boolean, "originatorclientname" text, "salesorderid" integer, "salesorderno" integer, "hasforeignasset" boolean, "salesorderlineforeignassetcount" integer, "hasmissingasset" boolean, "reportdate" date, "hasmultipledisposalassettype" boolean, "hasmultiplerepatriationassettype" boolean, "hasmultipletriagerefurbishmentassettype" boolean, "hasprocessedasset" boolean, "isconsignmentclientinstaller" boolean);
@@ -5245,19 +5174,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_failedunknownwarranty_reportlist_row" L
 $$;
 
 -- Silos/SalesOrderLine_ForeignAssetActionText
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetactiontext_row" AS ("foreignassetactiontextid" integer, "assettypeid" integer, "filterassetmodelid" integer, "foreignassetactionfulltext" text, "clientid" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetactiontext"("assettypeid" integer DEFAULT NULL, "filterassetmodelid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetactiontext_row" LANGUAGE sql STABLE AS $$
-    SELECT t."foreignassetactiontextid",
-           t."assettypeid",
-           t."filterassetmodelid",
-           t."foreignassetactionfulltext",
-           t."clientid"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-      AND ($3 IS NULL OR t."clientid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ForeignAssetConfirmedList
 
@@ -5266,78 +5182,8 @@ $$;
 -- Silos/SalesOrderLine_ForeignAssetConsignmentClientEmailSent
 
 -- Silos/SalesOrderLine_ForeignAssetDecisionInProgressList
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetdecisioninprogresslist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "foreignassetactiontext" text, "foreignassetactiontextid" integer, "isselected" boolean, "labelclientname" text, "manufacturername" text, "salesorderlineid" integer, "servicecontractid" integer, "shortforeignassetactiontext" text, "suggestedservicecontractid" integer, "compositebadgelabelclientid" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetdecisioninprogresslist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "foreignassetactiontextid" integer DEFAULT NULL, "compositebadgelabelclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdecisioninprogresslist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assettypeid",
-           t."assettypename",
-           t."badgeclientname",
-           t."consignmentclientid",
-           t."foreignassetactiontext",
-           t."foreignassetactiontextid",
-           t."isselected",
-           t."labelclientname",
-           t."manufacturername",
-           t."salesorderlineid",
-           t."servicecontractid",
-           t."shortforeignassetactiontext",
-           t."suggestedservicecontractid",
-           t."compositebadgelabelclientid"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."consignmentclientid" = $3)
-      AND ($4 IS NULL OR t."foreignassetactiontextid" = $4)
-      AND ($5 IS NULL OR t."compositebadgelabelclientid" = $5)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ForeignAssetDecisionReviewList
-CREATE TYPE dbo."usp_getsalesorderline_foreignassetdecisionreviewlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "decisiontext" text, "foreignassetactiontext" text, "foreignassetdecisionbyuid" integer, "foreignassetdecisiondate" date, "foreignassetdecisionid" integer, "foreignassetdecisionname" text, "islastforeignassetdecision" boolean, "locationid" integer, "salesorderlineid" integer, "servicecontractid" integer, "servicecontractname" text, "suggestedownerclientname" text, "trafficlightid" integer, "locationname" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_foreignassetdecisionreviewlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "foreignassetdecisionbyuid" integer DEFAULT NULL, "foreignassetdecisiondate" date DEFAULT NULL, "foreignassetdecisionid" integer DEFAULT NULL, "islastforeignassetdecision" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdecisionreviewlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."decisiontext",
-           t."foreignassetactiontext",
-           t."foreignassetdecisionbyuid",
-           t."foreignassetdecisiondate",
-           t."foreignassetdecisionid",
-           (SELECT x."foreignassetdecisionname" FROM dbo."foreignassetdecision" x WHERE x."foreignassetdecisionid" = t."foreignassetdecisionid"),
-           t."islastforeignassetdecision",
-           t."locationid",
-           t."salesorderlineid",
-           t."servicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid"),
-           t."trafficlightid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."badgeclientname",
-           t."labelclientname",
-           t."manufacturername"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assetstatusid" = $3)
-      AND ($4 IS NULL OR t."assettypeid" = $4)
-      AND ($5 IS NULL OR t."consignmentclientid" = $5)
-      AND ($8 IS NULL OR t."foreignassetdecisionid" = $8)
-      AND ($10 IS NULL OR t."locationid" = $10)
-      AND ($11 IS NULL OR t."servicecontractid" = $11)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ForeignAssetOriginatorClientEmailSent
 
@@ -5455,53 +5301,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatassetactionlist_row" LANGUAGE sql 
 $$;
 
 -- Silos/SalesOrderLine_RepatAssetActionText
-CREATE TYPE dbo."usp_getsalesorderline_repatassetactiontext_row" AS ("clientid" integer, "filterassetmodelid" integer, "repatassetactiontextid" integer, "repatassetactionfulltext" text, "filterassettypeid" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatassetactiontext"("clientid" integer DEFAULT NULL, "filterassetmodelid" integer DEFAULT NULL, "filterassettypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatassetactiontext_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."filterassetmodelid",
-           t."repatassetactiontextid",
-           t."repatassetactionfulltext",
-           t."filterassettypeid"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_RepatAssetDecisionInProgressList
-CREATE TYPE dbo."usp_getsalesorderline_repatassetdecisioninprogresslist_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "labelclientname" text, "manufacturername" text, "ownerclientid" integer, "repatassetactiontext" text, "repatassetactiontextid" integer, "salesorderlineid" integer, "servicecontractid" integer, "servicecontractname" text, "shortrepatassetactiontext" text, "suggestedservicecontractid" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatassetdecisioninprogresslist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "repatassetactiontextid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatassetdecisioninprogresslist_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assettypeid",
-           t."assettypename",
-           t."badgeclientname",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isselected",
-           t."labelclientname",
-           t."manufacturername",
-           t."ownerclientid",
-           t."repatassetactiontext",
-           t."repatassetactiontextid",
-           t."salesorderlineid",
-           t."servicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."shortrepatassetactiontext",
-           t."suggestedservicecontractid"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-      AND ($3 IS NULL OR t."clientid" = $3)
-      AND ($4 IS NULL OR t."repatassetactiontextid" = $4)
-      AND ($5 IS NULL OR t."consignmentclientid" = $5)
-      AND ($6 IS NULL OR t."ownerclientid" = $6)
-      AND ($7 IS NULL OR t."salesorderid" = $7)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_RepatAssetDecisionReviewList
 CREATE TYPE dbo."usp_getsalesorderline_repatassetdecisionreviewlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "compositerepatassetdecisionbyuid" integer, "compositerepatassetdecisiondate" date, "compositerepatassetdecisionid" integer, "compositerepatassetdecisionname" text, "compositerepatassetdecisiontext" text, "consignmentclientname" text, "hassalesorderid" integer, "iscompositelastrepatassetdecision" boolean, "locationid" integer, "ownerclientid" integer, "ownerclientname" text, "pendingtransfersalesorderid" integer, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "trafficlightid" integer, "transferfromsalesorderno" text, "transfertosalesorderno" text, "shortrepatassetactiontext" text, "locationname" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text);

@@ -22,11 +22,13 @@ DECLARE
     v_assetid integer := $1;
     v_clientid integer;
     v_isnew boolean := coalesce($7, 0) = 0;
+    v_match record;
 BEGIN
     IF $4 IS NULL OR btrim($4) = '' THEN
         RAISE EXCEPTION '*An asset serial number is required to check in';
     END IF;
     SELECT o.ConsignmentClientID INTO v_clientid FROM dbo.SalesOrder o WHERE o.SalesOrderID = $2;
+    SELECT * INTO v_match FROM dbo.usp_GetSalesOrderLine_AssetMatchTypeID($4, $5, $10, $11, $2);
     IF v_assetid IS NULL THEN
         SELECT a.AssetID INTO v_assetid FROM dbo.Asset a WHERE upper(a.AssetSerialNo) = upper(btrim($4))
         ORDER BY a.AssetID DESC LIMIT 1;
@@ -60,11 +62,20 @@ BEGIN
         IsCheckInPhotoReq = coalesce($18, false), ServiceContractID = $19, AssetCheckInID = $20, DuplicateText = $22,
         CheckedInDate = coalesce(l.CheckedInDate, current_date), ProcessedByUID = coalesce(l.ProcessedByUID, dbo.fn_CurrentDBUserID()),
         ConsignmentClientID = coalesce(v_clientid, l.ConsignmentClientID), CheckedInDateTime = coalesce(l.CheckedInDateTime, localtimestamp),
-        AssetMatchTypeID = coalesce(l.AssetMatchTypeID, CASE WHEN v_isnew THEN 2 ELSE 1 END) -- a line made here: Additional Asset
+        AssetMatchTypeID = coalesce(l.AssetMatchTypeID, CASE WHEN NOT v_isnew THEN 1 WHEN v_match.AssetMatchTypeID = 4 THEN 4 ELSE 2 END) -- a line made here: Additional or Foreign Asset
     WHERE l.SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The consignment order line % does not exist', usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;
     END IF;
+    -- a foreign asset awaits its consignment client's e-mail (ForeignAssetStatus 1), its owner the originator;
+    -- a line on a Repatriation contract awaits its suggested owner's e-mail (RepatAssetStatus 1), else the industry list's (4)
+    UPDATE dbo.SalesOrderLine AS l SET ForeignAssetStatusID = coalesce(l.ForeignAssetStatusID, 1), IsForeignAsset = true,
+        OriginatorClientID = coalesce(l.OriginatorClientID, v_match.SuggestedOwnerClientID)
+    WHERE l.SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID AND l.AssetMatchTypeID = 4;
+    UPDATE dbo.SalesOrderLine AS l SET RepatAssetStatusID = CASE WHEN coalesce(l.SuggestedOwnerClientID, l.OwnerClientID) IS NULL THEN 4 ELSE 1 END,
+        CompositeOwnerClientID = coalesce(l.SuggestedOwnerClientID, l.OwnerClientID)
+    WHERE l.SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID AND l.RepatAssetStatusID IS NULL AND l.AssetMatchTypeID <> 4
+      AND EXISTS (SELECT 1 FROM dbo.ServiceContract s WHERE s.ServiceContractID = l.ServiceContractID AND s.IsRepatriation);
     UPDATE dbo.Asset AS a SET SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID,
         AssetStatusID = CASE WHEN a.AssetStatusID IS NULL OR a.AssetStatusID IN (1, 2, 3, 4, 5, 28)
             THEN CASE WHEN $19 IS NULL THEN 26 ELSE 9 END ELSE a.AssetStatusID END -- 26: Checked In Service Contract Req

@@ -103,8 +103,10 @@ RETURNS SETOF dbo."usp_getsalesorder_row" LANGUAGE sql STABLE AS $$
            t."isquarantinetransferremove",
            (SELECT count(*)::int FROM dbo."salesorderassettype" x WHERE x."salesorderid" = t."salesorderid"),
            t."isinvalidservicecontracttransfer",
-           t."hasconsignmentsummaryrecipient",
-           t."hasoriginatorsummaryrecipient",
+           EXISTS (SELECT 1 FROM dbo."contact" c WHERE c."clientid" = t."consignmentclientid" AND c."isconsignmentsummaryrecipient"
+                   AND c."isactive" AND nullif(btrim(c."emailaddress"), '') IS NOT NULL),
+           EXISTS (SELECT 1 FROM dbo."contact" c WHERE c."clientid" = t."originatorclientid" AND c."isconsignmentsummaryrecipient"
+                   AND c."isactive" AND nullif(btrim(c."emailaddress"), '') IS NOT NULL),
            t."salesorderloadid",
            t."deliverypalletcount",
            t."transportcost",

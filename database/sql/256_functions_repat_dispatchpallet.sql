@@ -41,8 +41,10 @@ BEGIN
         clientinvoicegroupid = $8, clientinvoicegrouptypeid = $9,
         compositerepatassetdecisionid = $5, compositerepatassetdecisiondate = current_date,
         compositerepatassetdecisionbyuid = dbo.CurrentDBUserID(), iscompositelastrepatassetdecision = true,
-        compositerepatassetdecisiontext = (SELECT d.repatassetdecisionname FROM dbo.repatassetdecision d WHERE d.repatassetdecisionid = $5)
-    WHERE l.salesorderlineid = $6;
+        compositerepatassetdecisiontext = (SELECT d.repatassetdecisionname FROM dbo.repatassetdecision d WHERE d.repatassetdecisionid = $5),
+        -- Dispatch Required (1) and Destruction Approved (2) give their repat status; a Transfer (3) leaves repatriation
+        repatassetstatusid = CASE $5 WHEN 1 THEN 11 WHEN 2 THEN 9 WHEN 3 THEN NULL ELSE l.repatassetstatusid END
+    WHERE l.salesorderlineid = $6 OR ($6 IS NULL AND dbo.RepatAsset_IsInDecision(l, $1, $2, $3, $4, $10)); -- Apply All: the filters' lines
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The consignment order line % does not exist', $6;
     END IF;
@@ -58,8 +60,15 @@ BEGIN
         foreignassetdecisiondate = current_date, foreignassetdecisiondatetime = localtimestamp,
         foreignassetdecisionbyuid = dbo.CurrentDBUserID(), islastforeignassetdecision = true,
         assetmodelid = coalesce($1, l.assetmodelid), assettypeid = coalesce($2, l.assettypeid),
-        servicecontractid = coalesce($7, l.servicecontractid), suggestedownerclientid = coalesce($8, l.suggestedownerclientid)
-    WHERE l.salesorderlineid = $6;
+        servicecontractid = coalesce($7, l.servicecontractid), suggestedownerclientid = coalesce($8, l.suggestedownerclientid),
+        -- Foreign Asset Confirmed (3) goes to the originator's e-mail; Owned By Consignment Client (1) and Repatriation (2)
+        -- leave the foreign state (Added At Check In Ex Foreign Asset), 2 as a repat line of the suggested owner, else the industry list's
+        assetmatchtypeid = CASE $5 WHEN 3 THEN 10 WHEN 1 THEN 11 WHEN 2 THEN 11 ELSE l.assetmatchtypeid END,
+        foreignassetstatusid = CASE $5 WHEN 3 THEN 5 WHEN 1 THEN NULL WHEN 2 THEN NULL ELSE l.foreignassetstatusid END,
+        ownerclientid = CASE WHEN $5 = 1 THEN l.consignmentclientid ELSE l.ownerclientid END,
+        repatassetstatusid = CASE WHEN $5 = 2 THEN CASE WHEN coalesce($8, l.suggestedownerclientid) IS NULL THEN 4 ELSE 1 END ELSE l.repatassetstatusid END,
+        compositeownerclientid = CASE WHEN $5 = 2 THEN coalesce($8, l.suggestedownerclientid) ELSE l.compositeownerclientid END
+    WHERE l.salesorderlineid = $6 OR ($6 IS NULL AND dbo.ForeignAsset_IsInDecision(l, $1, $2, $3, $4, $9)); -- Apply All: the filters' lines
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The consignment order line % does not exist', $6;
     END IF;
@@ -123,7 +132,9 @@ BEGIN
         RAISE EXCEPTION '*All invalid rows must be resolved or discarded before the repat asset action can be committed';
     END IF;
     SELECT * INTO a FROM dbo.repatassetaction x WHERE x.repatassetactionid = $1;
-    UPDATE dbo.salesorderline l SET repatassetactionid = $1, hasrepatassetactionid = $1,
+    UPDATE dbo.salesorderline l SET repatassetactionid = $1, hasrepatassetactionid = $1, repatassetstatusid = 7,
+        repatassetactiontextid = $1, repatassetactiontext = a.actiontext, repatassetactionfulltext = a.actiontext,
+        shortrepatassetactiontext = left(a.actiontext, 50),
         suggestedownerclientid = coalesce(a.ownerclientid, l.suggestedownerclientid),
         ownerclientid = CASE WHEN a.claimownershipynanswer_isyes::boolean THEN a.ownerclientid ELSE l.ownerclientid END,
         compositeownerclientid = CASE WHEN a.claimownershipynanswer_isyes::boolean THEN a.ownerclientid ELSE l.compositeownerclientid END

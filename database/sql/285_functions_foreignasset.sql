@@ -33,6 +33,7 @@ RETURNS text LANGUAGE sql STABLE AS $$
     SELECT CASE
         WHEN l.checkedindate IS NULL OR l.destroyeddate IS NOT NULL OR l.dispatcheddate IS NOT NULL OR coalesce(l.isdestroyed, false)
             THEN NULL
+        WHEN l.assetmatchtypeid = 11 THEN NULL -- decided not foreign (Added At Check In Ex Foreign Asset)
         WHEN NOT (coalesce(l.assetmatchtypeid IN (4, 10), false) OR coalesce(l.isforeignasset, false)
                   OR coalesce(dbo.ForeignAsset_OwnerClientID(l) <> l.consignmentclientid, false)) THEN NULL
         WHEN l.assetmatchtypeid = 10 OR coalesce(l.foreignassetstatusid, 1) >= 5 THEN 'C'
@@ -205,15 +206,22 @@ RETURNS SETOF dbo."usp_getforeignassetaction_invalidimport_row" LANGUAGE sql STA
     ORDER BY i."RowNo"
 $$;
 
--- The valid rows' action texts go on the client's pending foreign assets, whose decision is then in progress.
+-- The valid rows' action texts go on the client's pending foreign assets, whose decision is then in progress; each
+-- distinct text of the client is a ForeignAssetAction row, whose id is the lines' action text id.
 CREATE FUNCTION dbo.usp_ProcessForeignAssetAction_Commit(ConsignmentClientID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     IF EXISTS (SELECT 1 FROM dbo.foreignassetactionimport i WHERE i."ConsignmentClientID" = $1 AND NOT coalesce(i."IsValid", false)) THEN
         RAISE EXCEPTION '*All invalid rows must be resolved or discarded before Action Text can be added to the Asset(s)';
     END IF;
+    INSERT INTO dbo.foreignassetaction (consignmentclientid, actiontext)
+    SELECT DISTINCT $1, i."ActionText" FROM dbo.foreignassetactionimport i
+    WHERE i."ConsignmentClientID" = $1 AND i."IsValid"
+      AND NOT EXISTS (SELECT 1 FROM dbo.foreignassetaction x WHERE x.consignmentclientid = $1 AND x.actiontext = i."ActionText");
     UPDATE dbo.salesorderline l SET foreignassetactiontext = i."ActionText", foreignassetactionfulltext = i."ActionText",
-        shortforeignassetactiontext = left(i."ActionText", 50), foreignassetstatusid = 4
+        shortforeignassetactiontext = left(i."ActionText", 50), foreignassetstatusid = 4,
+        foreignassetactiontextid = (SELECT min(x.foreignassetactionid) FROM dbo.foreignassetaction x
+                                    WHERE x.consignmentclientid = $1 AND x.actiontext = i."ActionText")
     FROM dbo.foreignassetactionimport i
     WHERE i."ConsignmentClientID" = $1 AND i."IsValid" AND upper(l.assetserialno) = upper(i."AssetSerialNo")
       AND l.consignmentclientid = $1 AND dbo.ForeignAsset_State(l) = 'P';

@@ -51,7 +51,7 @@ RETURNS SETOF dbo.usp_getsalesorderline_repatsummarylist_row LANGUAGE sql STABLE
           FROM dbo.SalesOrderLine l
           WHERE l.RepatAssetStatusID IS NOT NULL AND ($1 IS NULL OR l.CompositeOwnerClientID = $1)
           GROUP BY l.CompositeOwnerClientID) s
-    WHERE ($2 IS NULL OR (s.n1 > 0) = $2) AND ($3 IS NULL OR s.recipient = $3)
+    WHERE (NOT coalesce($2, false) OR s.n1 > 0) AND (NOT coalesce($3, false) OR s.recipient)
     ORDER BY s.clientname
 $$;
 
