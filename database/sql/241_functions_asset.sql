@@ -378,7 +378,8 @@ $$;
 -- Check-in's match of a serial number on the order: a line of the order not yet checked in is the Expected
 -- Asset (1); any other serial is a Foreign Asset Pending (4) when another client owns it (its asset's owner,
 -- or the asset owner library's client where the consignment client's library lacks it; that owner is its
--- suggested owner), else an Additional Asset (2); with the asset of that serial where there is one.
+-- suggested owner), else an Additional Asset (2); with the asset of that serial where there is one, and the
+-- suggested owner of the expected line.
 CREATE TYPE dbo."usp_getsalesorderline_assetmatchtypeid_row" AS ("assetid" integer, "assetid_manufacturerserialno" text, "assetid_moduleserialno" text, "assetmatchtypeid" integer, "assetmatchtypename" text, "assetserialno" text, "assettypeid" integer, "badgeclientid" integer, "compositeassetmodelid" integer, "compositeassettypeid" integer, "compositemanufacturerid" integer, "compositemanufactureyear" integer, "labelclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "compositeconsignmentclientid" integer, "compositesalesorderid" integer, "suggestedownerclientid" integer, "duplicatetext" text);
 CREATE FUNCTION dbo.usp_GetSalesOrderLine_AssetMatchTypeID(assetserialno text DEFAULT NULL, assettypeid integer DEFAULT NULL,
         badgeclientid integer DEFAULT NULL, labelclientid integer DEFAULT NULL, salesorderid integer DEFAULT NULL, duplicatetext text DEFAULT NULL)
@@ -386,7 +387,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetmatchtypeid_row" LANGUAGE sql STAB
     SELECT a.assetid, a.manufacturerserialno, a.moduleserialno, m.assetmatchtypeid, m.assetmatchtypename, btrim($1),
            coalesce($2, a.assettypeid), coalesce($3, a.badgeclientid), a.assetmodelid, coalesce($2, a.assettypeid), a.manufacturerid,
            a.manufactureyear, coalesce($4, a.labelclientid), $5, l.salesorderlineid, m.assetmatchtypeid, o.consignmentclientid, $5,
-           coalesce(f.clientid, a.ownerclientid), $6
+           coalesce(f.clientid, a.ownerclientid, l.suggestedownerclientid), $6
     FROM dbo.salesorder o
     LEFT JOIN dbo.salesorderline l ON l.salesorderid = o.salesorderid AND upper(l.assetserialno) = upper(btrim($1)) AND l.checkedindate IS NULL
     LEFT JOIN dbo.asset a ON a.assetid = coalesce(l.assetid, (SELECT x.assetid FROM dbo.asset x WHERE upper(x.assetserialno) = upper(btrim($1))

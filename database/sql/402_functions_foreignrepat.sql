@@ -19,6 +19,10 @@ RETURNS SETOF dbo."usp_getsalesorder_originatorrecipientlist_row" LANGUAGE sql S
     SELECT r.displayname, r.emailaddress, r.iscc, r.salesorderid FROM dbo.usp_GetSalesOrder_ConsignmentRecipientList($1, true) r
 $$;
 
+-- The foreign decisions' flags the decision screen reads (Enums.ForeignAssetDecision): Owned By Consignment Client
+-- takes a service contract, Repatriation a suggested owner.
+UPDATE dbo.foreignassetdecision d SET isownedbyconsignmentclient = d.foreignassetdecisionid = 1, isrepatriation = d.foreignassetdecisionid = 2;
+
 -- Foreign Assets (Decision): a client's foreign assets in decision are its pending ones whose action file is
 -- committed (ForeignAssetStatus 4); the screen's filters select among them (the composite badge/label client
 -- is the badge client, else the label client).

@@ -69,7 +69,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 								_cfg.Fields.MainSaveButton.Select()
 							End If
 						Case e.Alt And e.KeyCode = Keys.S
-							If .Fields.MainSaveButton.ControlPermissions.CurrentPermissionType = PermissionType.Modal Then
+							If .Fields.MainSaveButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled Then
 								If .Fields.Tabs.SelectedTab = "Main" Then
 									.Fields.MainSaveButton.Select()
 									.BusinessLogic.MainSaveButton_Click(Nothing, Nothing)
@@ -80,7 +80,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 								_cfg.Fields.MainCancelButton.Select()
 							End If
 						Case e.Alt And e.KeyCode = Keys.C
-							If .Fields.MainCancelButton.ControlPermissions.CurrentPermissionType = PermissionType.Modal Then
+							If .Fields.MainCancelButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled Then
 								If .Fields.Tabs.SelectedTab = "Main" Then
 									.Fields.MainCancelButton.Select()
 									.BusinessLogic.CancelButton_Click(Nothing, Nothing)
@@ -93,12 +93,12 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 								_cfg.Fields.FilterPanelCollapseButton.Highlight()
 							End If
 						Case e.Alt And e.KeyCode = Keys.F
-							If .Fields.FilterPanelFilterButton.ControlPermissions.CurrentPermissionType = PermissionType.Modal Then
+							If .Fields.FilterPanelFilterButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled Then
 								.Fields.FilterPanelFilterButton.Select()
 								.BusinessLogic.FilterButton_Click(Nothing, Nothing)
 							End If
 						Case e.Alt And e.KeyCode = Keys.L
-							If .Fields.FilterPanelClearButton.ControlPermissions.CurrentPermissionType = PermissionType.Modal Then
+							If .Fields.FilterPanelClearButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled Then
 								.Fields.FilterPanelClearButton.Select()
 								.BusinessLogic.ClearFilterButton_Click(Nothing, Nothing)
 							End If
@@ -135,7 +135,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 					 .Fields.Grid.IsDirty OrElse
 					 Not Grid_DATA.IsValid() Then
 					.DataBinder.Refresh_Grid()
-					.Fields.Grid.ControlPermissions.DependencyPermissionType = PermissionType.Modal
+					.Fields.Grid.ControlPermissions.DependencyPermissionType = PermissionType.Enabled
 				End If
 			End With
 		End Sub
@@ -294,7 +294,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 		''' </summary>
 		Friend Sub Grid_RowDoubleClick(sender As Object, row As WinForms.Controls.Grids.GridRow)
 			Dim frm As Fields = _cfg.Fields
-			If Fields.Grid_Columns.ViewActionTextButton.ControlPermissions.CurrentPermissionType = PermissionType.Modal OrElse
+			If Fields.Grid_Columns.ViewActionTextButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled OrElse
 				 (Fields.Grid_Columns.ViewActionTextButton.ControlPermissions.CurrentPermissionType = PermissionType.Disabled _
 				  AndAlso Not Fields.Grid_Columns.ViewActionTextButton.IsDataAction AndAlso
 				  Not Fields.Grid_Columns.ViewActionTextButton.ControlPermissions.IsModal) Then
@@ -351,7 +351,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 					' The Filter button is shown only while DataBinder.Filters_IsValid holds, and
 					' is otherwise Invisible. Every filter handler repeats this check.
 					If _cfg.DataBinder.Filters_IsValid Then
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Modal
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Enabled
 					Else
 						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Invisible
 					End If
@@ -368,7 +368,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 						WinForms.Settings.WFSV.IsSuppressEvents = True
 						.AssetModelIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetModelID_CACHEITEM.Data, Common.DAL.Silos.AssetModel_ForeignAssetDecisionInProgress.Fields.ASSETMODELID, Common.DAL.Silos.AssetModel_ForeignAssetDecisionInProgress.Fields.ASSETMODELFULLNAME)
 						WinForms.Settings.WFSV.IsSuppressEvents = False
-						.AssetModelIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Modal
+						.AssetModelIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Enabled
 					Else
 						.AssetModelIDFilterComboBox.Clear()
 						' With no type chosen, the model combo is emptied and disabled, not
@@ -384,7 +384,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 						WinForms.Settings.WFSV.IsSuppressEvents = True
 						.ForeignAssetActionTextIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ForeignAssetActionTextID_CACHEITEM.Data, Common.DAL.Silos.SalesOrderLine_ForeignAssetActionText.Fields.FOREIGNASSETACTIONTEXTID, Common.DAL.Silos.SalesOrderLine_ForeignAssetActionText.Fields.FOREIGNASSETACTIONFULLTEXT)
 						WinForms.Settings.WFSV.IsSuppressEvents = False
-						.ForeignAssetActionTextIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Modal
+						.ForeignAssetActionTextIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Enabled
 					Else
 						.ForeignAssetActionTextIDFilterComboBox.Clear()
 						.ForeignAssetActionTextIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Disabled
@@ -421,7 +421,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 			Try
 				With _cfg.Fields
 					If _cfg.DataBinder.Filters_IsValid Then
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Modal
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Enabled
 					Else
 						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Invisible
 					End If
@@ -434,7 +434,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 						WinForms.Settings.WFSV.IsSuppressEvents = True
 						.ForeignAssetActionTextIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ForeignAssetActionTextID_CACHEITEM.Data, Common.DAL.Silos.SalesOrderLine_ForeignAssetActionText.Fields.FOREIGNASSETACTIONTEXTID, Common.DAL.Silos.SalesOrderLine_ForeignAssetActionText.Fields.FOREIGNASSETACTIONFULLTEXT)
 						WinForms.Settings.WFSV.IsSuppressEvents = False
-						.ForeignAssetActionTextIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Modal
+						.ForeignAssetActionTextIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Enabled
 					Else
 						.ForeignAssetActionTextIDFilterComboBox.Clear()
 						.ForeignAssetActionTextIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Disabled
@@ -468,7 +468,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 			Try
 				With _cfg.Fields
 					If _cfg.DataBinder.Filters_IsValid Then
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Modal
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Enabled
 					Else
 						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Invisible
 					End If
@@ -501,7 +501,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 			Try
 				With _cfg.Fields
 					If _cfg.DataBinder.Filters_IsValid Then
-						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Modal
+						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Enabled
 					Else
 						.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Invisible
 					End If
@@ -537,7 +537,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 				With _cfg.Fields
 					.ServiceContractIDComboBox.SelectedValue = Nothing
 					If .AssetTypeID.HasValue And .ConsignmentClientID.HasValue Then
-						.ServiceContractIDComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Modal
+						.ServiceContractIDComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Enabled
 						SCREENDATA.ServiceContractIDComboBox_CACHEITEM = APSV.DataLayer.ServiceContract_SimpleList.Get(Nothing, .AssetTypeID, Nothing, .ConsignmentClientID, True, False, True, True)
 						If Not SCREENDATA.ServiceContractIDComboBox_CACHEITEM.Success Then
 							Throw New Common.Structures.ScreenDataException(SCREENDATA.ServiceContractIDComboBox_CACHEITEM, False, False)
@@ -550,7 +550,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 					End If
 					.SuggestedOwnerClientIDComboBox.SelectedValue = Nothing
 					If .ConsignmentClientID.HasValue Then
-						.SuggestedOwnerClientIDComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Modal
+						.SuggestedOwnerClientIDComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Enabled
 						' The first argument is true when the screen has no ClientID.
 						SCREENDATA.SuggestedOwnerClientIDComboBox_CACHEITEM = APSV.DataLayer.Client_OwnerList.Get(Not .ClientID.HasValue, True, .ConsignmentClientID, Nothing)
 						If Not SCREENDATA.SuggestedOwnerClientIDComboBox_CACHEITEM.Success Then
@@ -604,7 +604,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 				With _cfg.Fields
 					.ServiceContractIDComboBox.SelectedValue = Nothing
 					If .AssetTypeID.HasValue And .ConsignmentClientID.HasValue Then
-						.ServiceContractIDComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Modal
+						.ServiceContractIDComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Enabled
 						SCREENDATA.ServiceContractIDComboBox_CACHEITEM = APSV.DataLayer.ServiceContract_SimpleList.Get(Nothing, .AssetTypeID, Nothing, .ConsignmentClientID, True, False, True, True)
 						If Not SCREENDATA.ServiceContractIDComboBox_CACHEITEM.Success Then
 							Throw New Common.Structures.ScreenDataException(SCREENDATA.ServiceContractIDComboBox_CACHEITEM, False, False)
@@ -754,7 +754,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 		''' Locks the whole application while the screen or the grid holds unsaved changes. Dirty
 		''' means DataBinder.IsDirty or Grid.IsDirty. While locked, other windows, both menus, the
 		''' filter combos and the view-action-text column go Disabled, and Filter, Clear, Review and
-		''' Apply All go Invisible. Once the screen is clean again, all of them return to Modal.
+		''' Apply All go Invisible. Once the screen is clean again, all of them return to Enabled.
 		''' </summary>
 		Public Sub Main_RefreshControlPermissions(userInteractionType As WinForms.Constants.UserInteractionType, Optional gridName As String = Nothing)
 			With _cfg.Fields
@@ -775,8 +775,8 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 						newPermissionTypeModal = PermissionType.Disabled
 						newPermissionTypeDisabled = PermissionType.Invisible
 					Else
-						newPermissionTypeModal = PermissionType.Modal
-						newPermissionTypeDisabled = PermissionType.Modal
+						newPermissionTypeModal = PermissionType.Enabled
+						newPermissionTypeDisabled = PermissionType.Enabled
 					End If
 					App.MainForm.SetNonActiveWindows(newPermissionTypeModal)
 
@@ -797,14 +797,14 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 				' Grid_IsValid hold. If no decision is chosen, Save stays hidden even when rows
 				' are ticked.
 				If isModal AndAlso isVisibleShouldBeEnabled Then
-					.MainSaveButton.ControlPermissions.ModalPermissionType = PermissionType.Modal
+					.MainSaveButton.ControlPermissions.ModalPermissionType = PermissionType.Enabled
 				Else
 					.MainSaveButton.ControlPermissions.ModalPermissionType = PermissionType.Invisible
 				End If
 				' Without a ClientID, Cancel is always shown, because CancelButton_Click then
 				' closes the screen instead of refreshing it.
 				If isModal OrElse Not .ClientID.HasValue Then
-					.MainCancelButton.ControlPermissions.ModalPermissionType = PermissionType.Modal
+					.MainCancelButton.ControlPermissions.ModalPermissionType = PermissionType.Enabled
 				Else
 					.MainCancelButton.ControlPermissions.ModalPermissionType = PermissionType.Invisible
 				End If
@@ -976,7 +976,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 			Dim result As Boolean = True
 			Dim isGridSaved As Boolean = True
 			With _cfg.Fields
-				If .MainSaveButton.ControlPermissions.CurrentPermissionType = PermissionType.Modal Then
+				If .MainSaveButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled Then
 					Try
 						_cfg.CustomMethodResult = _cfg.CustomMethods.Main_PreSave(sender, e)
 						If Not _cfg.CustomMethodResult.Success Then
