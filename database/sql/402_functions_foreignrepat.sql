@@ -22,6 +22,8 @@ $$;
 -- The foreign decisions' flags the decision screen reads (Enums.ForeignAssetDecision): Owned By Consignment Client
 -- takes a service contract, Repatriation a suggested owner.
 UPDATE dbo.foreignassetdecision d SET isownedbyconsignmentclient = d.foreignassetdecisionid = 1, isrepatriation = d.foreignassetdecisionid = 2;
+-- Likewise the repat decisions (Enums.RepatAssetDecision): Transfer takes a service contract.
+UPDATE dbo.repatassetdecision d SET istransfer = d.repatassetdecisionid = 3;
 
 -- Foreign Assets (Decision): a client's foreign assets in decision are its pending ones whose action file is
 -- committed (ForeignAssetStatus 4); the screen's filters select among them (the composite badge/label client

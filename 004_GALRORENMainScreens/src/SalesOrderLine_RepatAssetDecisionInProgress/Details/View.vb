@@ -4,7 +4,7 @@ Imports RalnoRo.WinForms.Layout.Views
 Namespace SalesOrderLine_RepatAssetDecisionInProgress.Details
 ''' <summary>
 ''' Lays out the repat decisions in progress screen: a header (title, user info, subtitle, MainCancel, MainSave, ViewSalesOrderLine_RepatAssetDecisionReview, Main_ApplyAll buttons), the
-''' expanded and collapsed filter columns, and the "Main" tab holding the grid. Written after
+''' expanded and collapsed filter columns, and the "Main" tab holding the decision controls and the grid. Written after
 ''' StockLocation_StockLocation.List and ClientPrice.List.
 ''' </summary>
 Public Class View
@@ -96,14 +96,19 @@ Public Class View
     End Function
 
     ''' <summary>
-    ''' The grid fills the tab.
+    ''' The decision controls (owner, decision, invoice requirement, invoice group) sit above the grid, which fills the rest of the tab.
     ''' </summary>
     Private Function GetGridPanel() As Panel
         Dim viewSections As New List(Of ViewSection) From {
                 New ViewSection With {.HeightSizeType = SizeType.Percent, .Height = 100}}
         viewSections(0).AddViewColumn(New ViewColumn With {.WidthSizeType = SizeType.Percent, .Width = 100, .Padding = New Padding(10, 10, 10, 10)})
-        viewSections(0).ViewColumns(0).AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Percent, .Height = 100})
-        viewSections(0).ViewColumns(0).ViewRows(0).ViewCells.Add(New ViewCell With {.Control = _cfg.Fields.Grid, .WidthSizeType = SizeType.Percent, .Width = 100, .Padding = New Padding(0, 0, 0, 6)})
+        Dim column As ViewColumn = viewSections(0).ViewColumns(0)
+        AddField(column, _cfg.Fields.ClientNameTextBox_Label, _cfg.Fields.ClientNameTextBox)
+        AddField(column, _cfg.Fields.RepatAssetDecisionIDComboBox_Label, _cfg.Fields.RepatAssetDecisionIDComboBox)
+        AddField(column, _cfg.Fields.ClientInvoiceGroupTypeIDComboBox_Label, _cfg.Fields.ClientInvoiceGroupTypeIDComboBox)
+        AddField(column, _cfg.Fields.ClientInvoiceGroupIDComboBox_Label, _cfg.Fields.ClientInvoiceGroupIDComboBox)
+        column.AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Percent, .Height = 100, .ViewCells = New List(Of ViewCell) From {
+                            New ViewCell With {.Control = _cfg.Fields.Grid, .WidthSizeType = SizeType.Percent, .Width = 100, .Padding = New Padding(0, 0, 0, 6)}}})
 
         Return New Panel(viewSections) With {.AutoScrollMinSize = New Drawing.Size(935, 240), .AutoScroll = True}
     End Function
@@ -124,6 +129,13 @@ Public Class View
         column.AddRow()
         Return New Panel(viewSections, 276)
     End Function
+
+    Private Sub AddField(column As ViewColumn, label As Control, control As Control)
+        column.AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 29, .ViewCells = New List(Of ViewCell) From {
+                            New ViewCell With {.Control = label, .WidthSizeType = SizeType.Absolute, .Width = 200},
+                            New ViewCell With {.Control = control, .WidthSizeType = SizeType.Absolute, .Width = 300},
+                            New ViewCell}})
+    End Sub
 
     Private Sub AddFilter(column As ViewColumn, label As Control, control As Control)
         column.AddViewRow(New ViewRow With {.HeightSizeType = SizeType.Absolute, .Height = 23, .ViewCells = New List(Of ViewCell) From {New ViewCell With {.Control = label}}})
