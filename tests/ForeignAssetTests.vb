@@ -123,6 +123,65 @@ Public Class ForeignAssetTests
   End Sub
 
   ''' <summary>
+  ''' Check-in makes a serial of another client's asset owner library a pending foreign asset, a new one an additional
+  ''' asset. Once their action file is committed the Foreign Assets (Decision) lists name their type and action texts;
+  ''' Apply All of one action text confirms its line, a Repatriation makes the other a repat line of its suggested
+  ''' owner; Foreign Decision Review lists the decided lines only, by decision.
+  ''' </summary>
+  <Fact>
+  Public Sub CheckedInSerialOfAnotherOwnerIsAForeignAssetThatItsDecisionMovesOn()
+    Dim dal = OpenDal(_db)
+    Dim client = NewClient(_db, "Foreign consignor"), owner = NewClient(_db, "Library owner")
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    RunSql(_db, "INSERT INTO dbo.ClientAsset (AssetSerialNo, ClientID) VALUES ('LIB1-' || @p1, @p0), ('LIB2-' || @p1, @p0)", owner, tag)
+    Dim orderId = CheckInOrder(_db, dal, client, Nothing, Nothing, "LIB1-" & tag, "LIB2-" & tag, "NEW-" & tag)
+    Assert.Equal("4,4,2", RunSql(_db, "SELECT string_agg(AssetMatchTypeID::text, ',' ORDER BY AssetSerialNo) FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0", orderId))
+    RunSql(_db, "UPDATE dbo.SalesOrderLine SET AssetTypeID = 1 WHERE SalesOrderID = @p0", orderId)
+    RunSql(_db, "INSERT INTO dbo.ForeignAssetActionImport (""ConsignmentClientID"", ""RowNo"", ""AssetSerialNo"", ""ActionText"") VALUES (@p0, 1, 'LIB1-' || @p1, 'Return'), (@p0, 2, 'LIB2-' || @p1, 'Keep')", client, tag)
+    Assert.True(dal.ForeignAssetActionImport_Validate.Execute(client).Success)
+    Assert.True(dal.ForeignAssetAction_Commit.Execute(client).Success)
+
+    Assert.Equal("Gas Meter (2)", dal.AssetType_ForeignAssetDecisionInProgress.Get(client).Data.Rows(0).Field(Of String)("ASSETTYPEFULLNAME"))
+    Dim keep = dal.SalesOrderLine_ForeignAssetActionText.Get(1, Nothing, client).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("FOREIGNASSETACTIONFULLTEXT") = "Keep (1)")
+    Assert.True(dal.SalesOrderLine_ForeignAssetDecision.Execute(Nothing, 1, client, keep.Field(Of Integer)("FOREIGNASSETACTIONTEXTID"), 3).Success)
+    Dim other = dal.SalesOrderLine_ForeignAssetDecisionInProgressList.Get(Nothing, 1, client, Nothing, Nothing).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal("LIB1-" & tag, other.Field(Of String)("ASSETSERIALNO"))
+    Assert.True(dal.SalesOrderLine_ForeignAssetDecision.Execute(ForeignAssetDecisionID:=2, SalesOrderLineID:=other.Field(Of Integer)("SALESORDERLINEID"), SuggestedOwnerClientID:=owner).Success)
+    Assert.Equal($"11//1/{owner},10/5//", RunSql(_db, "SELECT string_agg(concat_ws('/', AssetMatchTypeID, coalesce(ForeignAssetStatusID::text, ''), coalesce(RepatAssetStatusID::text, ''), coalesce(CompositeOwnerClientID::text, '')), ',' ORDER BY AssetSerialNo) FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0 AND AssetSerialNo LIKE 'LIB%'", orderId))
+
+    Assert.Equal(2, dal.SalesOrderLine_ForeignAssetDecisionReviewList.Get(ConsignmentClientID:=client).Data.Rows.Count)
+    Assert.Equal("LIB2-" & tag, dal.SalesOrderLine_ForeignAssetDecisionReviewList.Get(ConsignmentClientID:=client, ForeignAssetDecisionID:=3).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
+  End Sub
+
+  ''' <summary>
+  ''' A line checked in on a Repatriation contract awaits its suggested owner's e-mail, which Email All Suggested
+  ''' finds; the owner's committed action file puts it in Repat Assets (Decision), and Apply All of Destruction
+  ''' Approved approves it for destruction.
+  ''' </summary>
+  <Fact>
+  Public Sub RepatriationLineAwaitsItsSuggestedOwnerUntilTheOwnersDecision()
+    Dim dal = OpenDal(_db)
+    Dim client = NewClient(_db, "Repat consignor"), owner = NewClient(_db, "Repat owner")
+    Dim serial = "REP-" & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim contract = CInt(RunSql(_db, "INSERT INTO dbo.ServiceContract (ServiceContractName, ClientID, IsRepatriation, IsActive) VALUES ('Repat', @p0, true, true) RETURNING ServiceContractID", client))
+    Dim orderId = CInt(RunSql(_db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo) VALUES (@p0, @p0) RETURNING SalesOrderID", client))
+    Dim lineId = CInt(RunSql(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, SuggestedOwnerClientID) VALUES (@p0, @p1, @p2) RETURNING SalesOrderLineID", orderId, serial, owner))
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=orderId, AssetSerialNo:=serial, SalesOrderLineID:=lineId, ServiceContractID:=contract, AssetTypeID:=1).Success)
+    Assert.True(dal.Contact.Save(Nothing, owner, Nothing, Nothing, "own@example.com", Nothing, "Own", True, False, "Er", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, True, False, False).Success)
+
+    Dim summary = dal.SalesOrderLine_RepatSummaryList.Get(owner, True, False)
+    Assert.Equal(1, summary.Data.Rows.Cast(Of DataRow)().Single().Field(Of Integer)("SUGGESTEDOWNEREMAILNOTSENTCOUNT"))
+    Dim action = dal.RepatAssetAction.Save("Ours", owner, Nothing, CInt(Constants.Enums.YNAnswer.Yes))
+    RunSql(_db, "INSERT INTO dbo.RepatAssetActionImport (""RepatAssetActionID"", ""RowNo"", ""AssetSerialNo"") VALUES (@p0, 1, @p1)", action.ReturnValue, serial)
+    Assert.True(dal.RepatAssetActionImport_Validate.Execute(action.ReturnValue).Success)
+    Assert.True(dal.RepatAssetAction_Commit.Execute(action.ReturnValue).Success)
+
+    Assert.Equal(serial, dal.SalesOrderLine_RepatAssetDecisionInProgressList.Get(ClientID:=owner).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
+    Assert.True(dal.SalesOrderLine_RepatAssetDecision.Execute(OwnerClientID:=owner, RepatAssetDecisionID:=CInt(Constants.Enums.RepatAssetDecision.DestructionApproved)).Success)
+    Assert.Equal(CInt(Constants.Enums.RepatAssetStatus.ApprovedForDestruction), RunSql(_db, "SELECT RepatAssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId))
+  End Sub
+
+  ''' <summary>
   ''' Quarantine Req: a line whose suggested contract is a quarantine one is counted to add; a Quarantine Transfer
   ''' (Add) order of the client takes it as a transfer line to that contract, and the list shows it pending on that order.
   ''' </summary>

@@ -67,6 +67,23 @@ Public Class OrdersTests
     Assert.Equal("Ann Smith", row.Field(Of String)(GALROREN.Common.DAL.Silos.Contact_List.Fields.CONTACTNAME))
   End Sub
 
+  ''' <summary>The order summary e-mails go to the order client's active Consignment Summary Report Recipient
+  ''' contacts, which the order reports having; an originator without such a contact has none.</summary>
+  <Fact>
+  Public Sub OrderSummaryRecipientsAreTheClientsConsignmentSummaryContacts()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Summary client")
+    Scalar(_db, "UPDATE dbo.SalesOrder SET OriginatorClientID = @p0 WHERE SalesOrderID = @p1", NewOrder(_db, "Summary originator").ClientID, order.SalesOrderID)
+    Assert.True(dal.Contact.Save(Nothing, order.ClientID, Nothing, Nothing, "sue@example.com", Nothing, "Sue", True, False, "Sum", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, True, False, False, False, False).Success)
+    Assert.True(dal.Contact.Save(Nothing, order.ClientID, Nothing, Nothing, "bob@example.com", Nothing, "Bob", True, True, "Key", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, False, False, False).Success)
+
+    Dim row = dal.SalesOrder.Get(order.SalesOrderID).Data.Rows(0)
+    Assert.True(row.Field(Of Boolean)("HASCONSIGNMENTSUMMARYRECIPIENT"))
+    Assert.False(row.Field(Of Boolean)("HASORIGINATORSUMMARYRECIPIENT"))
+    Assert.Equal({"sue@example.com"}, dal.SalesOrder_ConsignmentRecipientList.Get(order.SalesOrderID).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("EMAILADDRESS")))
+    Assert.Empty(dal.SalesOrder_OriginatorRecipientList.Get(order.SalesOrderID).Data.Rows)
+  End Sub
+
   ''' <summary>
   ''' The consignment line import: the workbook's rows are bulk-copied and validated; a row of an unknown asset
   ''' type and a repeated serial number are invalid with their reasons, the valid rows are committed as the
