@@ -1,7 +1,7 @@
 -- Repat and foreign asset decisions, the repat asset import, transfer lines, dispatch approval by filters and
 -- dispatch pallets, written by hand. A decision is stored on the consignment order line with who took it and
--- when; a repat asset action's import gives the listed assets in stock to the action's owner client when the
--- owner claims them. A dispatch pallet is a stock location of type 8 named "P<id>" with its layers (type 9);
+-- when, and moves the line on to the state it names; a repat asset action's import puts the listed assets in
+-- stock in their owner's decision and gives them to the action's owner client when the owner claims them. A dispatch pallet is a stock location of type 8 named "P<id>" with its layers (type 9);
 -- picking an asset onto a pallet sets its dispatch approved status On Pallet (2).
 -- 210_functions_silos.sql leaves these procedures to this file.
 
