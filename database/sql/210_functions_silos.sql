@@ -6709,41 +6709,6 @@ RETURNS SETOF dbo."usp_getstocklocationmovement_itemstocklocationlist_row" LANGU
     ORDER BY t."stocklocationmovementid"
 $$;
 
--- Silos/StockLocationMovement_ReportList
-CREATE TYPE dbo."usp_getstocklocationmovement_reportlist_row" AS ("addedbyuid" integer, "addedbyuserinitials" text, "addeddate" date, "addeddatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "dispatchorderno" integer, "fromhandlingunitstocklocationname" text, "fromlocationid" integer, "fromlocationname" text, "fromstocklocationstocklocationid" integer, "fromstocklocationstocklocationname" text, "isinternal" boolean, "itemstocklocationname" text, "itemstocklocationtypeid" integer, "itemstocklocationtypename" text, "movementtypeid" integer, "movementtypename" text, "picklistref" text, "stockcageownerclientid" integer, "stockcageownerclientname" text, "stocktakeref" text, "tohandlingunitstocklocationname" text, "tolocationid" integer, "tolocationname" text, "tostocklocationstocklocationid" integer, "tostocklocationstocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocationmovement_reportlist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "fromhandlingunitstocklocationname" text DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "fromstocklocationstocklocationid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "itemstocklocationname" text DEFAULT NULL, "itemstocklocationtypeid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "picklistref" text DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "stocktakeref" text DEFAULT NULL, "tohandlingunitstocklocationname" text DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "tostocklocationstocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocklocationmovement_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedbyuid",
-           t."addedbyuserinitials",
-           t."addeddate",
-           t."addeddatetime",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatchorderno",
-           t."fromhandlingunitstocklocationname",
-           t."fromlocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
-           t."fromstocklocationstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromstocklocationstocklocationid"),
-           t."isinternal",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."itemstocklocationid"),
-           t."itemstocklocationtypeid",
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."itemstocklocationtypeid"),
-           t."movementtypeid",
-           (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
-           t."picklistref",
-           t."stockcageownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
-           t."stocktakeref",
-           t."tohandlingunitstocklocationname",
-           t."tolocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
-           t."tostocklocationstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tostocklocationstocklocationid")
-    FROM dbo."stocklocationmovement" t
-    ORDER BY t."stocklocationmovementid"
-$$;
-
 -- Silos/StockLocationMovement_StocktakeList
 CREATE TYPE dbo."usp_getstocklocationmovement_stocktakelist_row" AS ("addedtext" text, "fromhandlingunitstocklocationname" text, "fromlocationname" text, "fromstocklocationstocklocationname" text, "itemstocklocationname" text, "movementid" integer, "movementtypename" text, "stocktakeid" integer, "tohandlingunitstocklocationname" text, "tolocationname" text, "tostocklocationstocklocationname" text, "trafficlightid" integer, "stocktakestocklocationid" integer, "stocktakeitemstatusname" text);
 CREATE FUNCTION dbo."usp_getstocklocationmovement_stocktakelist"("stocktakeid" integer DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL)
@@ -7171,20 +7136,6 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_stocklocationlist_row" LANGUAGE
            t."pendinginpendinghucount"
     FROM dbo."stocktakestocklocation" t
     WHERE ($1 IS NULL OR t."stocktakeid" = $1)
-    ORDER BY t."stocktakestocklocationid"
-$$;
-
--- Silos/StocktakeStockLocation_TempStockCageStockLocationID
-CREATE TYPE dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid_row" AS ("layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocktakestocklocationid" integer);
-CREATE FUNCTION dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid"("stocktakestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."layercount",
-           t."parentstocklocationfullname",
-           t."stockcagestocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           t."stocktakestocklocationid"
-    FROM dbo."stocktakestocklocation" t
-    WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
     ORDER BY t."stocktakestocklocationid"
 $$;
 

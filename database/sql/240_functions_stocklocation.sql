@@ -45,6 +45,12 @@ CREATE FUNCTION dbo.stocklocation_calctotals(stockcageid integer) RETURNS void L
     WHERE s.stocklocationid = $1;
 $$;
 
+-- Who added a stock location and when ("Created By"): the user's initials and the date and time.
+CREATE FUNCTION dbo.stocklocation_addedtext() RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT concat_ws(' ', (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID()),
+                     to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+$$;
+
 -- A new cage with its layers, in the warehouse place or handling unit named.
 CREATE FUNCTION dbo.stocklocation_addstockcage(locationid integer, layercount integer, parentname text) RETURNS integer
 LANGUAGE plpgsql AS $$
@@ -61,13 +67,18 @@ BEGIN
             hasasset, stocklocationstatusid, addeddatetime, ismoveable)
     VALUES (3, true, $1, $2, $2, v_parent, true, false, false, true, false, 0, true, true, false, 4, localtimestamp, true)
     RETURNING s.stocklocationid INTO v_id;
-    UPDATE dbo.stocklocation s SET stocklocationno = v_id, stockcagestocklocationid = v_id WHERE s.stocklocationid = v_id;
+    UPDATE dbo.stocklocation s SET stocklocationno = v_id, stockcagestocklocationid = v_id, addedtext = dbo.stocklocation_addedtext(),
+        parentstocklocationname = p.stocklocationname, isparenthandlingunit = coalesce(p.stocklocationtypeid = 7, false),
+        handlingunitstocklocationid = CASE WHEN p.stocklocationtypeid = 7 THEN p.stocklocationid END,
+        stocklocationstocklocationid = CASE WHEN p.stocklocationtypeid = 7 THEN p.parentstocklocationid ELSE p.stocklocationid END
+    FROM (SELECT NULL) z LEFT JOIN dbo.stocklocation p ON p.stocklocationid = v_parent
+    WHERE s.stocklocationid = v_id;
     INSERT INTO dbo.stocklocation (stocklocationtypeid, stocklocationno, parentstocklocationid, stockcagestocklocationid,
             locationid, isactive, assetcount, hasasset, isstocklayercomplete, isnotstocklayercomplete, stocklocationstatusid)
     SELECT 4, n, v_id, v_id, $1, true, 0, false, false, true, 4 FROM generate_series(1, $2) n;
     INSERT INTO dbo.stocklocationmovement (itemstocklocationid, movementtypeid, tostocklocationstocklocationid, tolocationid,
-            isstockcage, addeddatetime, addeddate)
-    VALUES (v_id, 9, v_parent, $1, true, localtimestamp, current_date);
+            isstockcage, addeddatetime, addeddate, addedbyuid)
+    VALUES (v_id, 9, v_parent, $1, true, localtimestamp, current_date, dbo.fn_CurrentDBUserID());
     RETURN v_id;
 END $$;
 
@@ -198,12 +209,14 @@ BEGIN
     PERFORM dbo.stocklocation_calctotals(v_cage);
 END $$;
 
--- Adds HandlingUnitCount handling units; the last one's ID comes back.
+-- Adds HandlingUnitCount handling units; the first one's ID comes back.
 CREATE FUNCTION dbo.usp_ProcessStockLocation_BatchAddHandlingUnit(consignmentclientid integer DEFAULT NULL,
         handlingunitcount integer DEFAULT NULL, isinternal boolean DEFAULT NULL, locationid integer DEFAULT NULL,
         parentstocklocationid integer DEFAULT NULL, INOUT handlingunitstocklocationid integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
+DECLARE v_id integer;
 BEGIN
+    handlingunitstocklocationid := NULL;
     IF coalesce($2, 0) < 1 THEN
         RAISE EXCEPTION '*Please enter the number of Handling Units to add';
     END IF;
@@ -211,9 +224,11 @@ BEGIN
         INSERT INTO dbo.stocklocation AS s (stocklocationtypeid, ishandlingunit, consignmentclientid, isinternal, isnotinternal,
                 locationid, parentstocklocationid, isactive, isnotactive, stocklocationstatusid, addeddatetime, ismoveable)
         VALUES (7, true, $1, coalesce($3, false), NOT coalesce($3, false), $4, $5, true, false, 4, localtimestamp, true)
-        RETURNING s.stocklocationid INTO usp_ProcessStockLocation_BatchAddHandlingUnit.handlingunitstocklocationid;
-        UPDATE dbo.stocklocation s SET stocklocationno = s.stocklocationid, handlingunitstocklocationid = s.stocklocationid
-        WHERE s.stocklocationid = usp_ProcessStockLocation_BatchAddHandlingUnit.handlingunitstocklocationid;
+        RETURNING s.stocklocationid INTO v_id;
+        UPDATE dbo.stocklocation s SET stocklocationno = s.stocklocationid, handlingunitstocklocationid = s.stocklocationid,
+            addedtext = dbo.stocklocation_addedtext()
+        WHERE s.stocklocationid = v_id;
+        usp_ProcessStockLocation_BatchAddHandlingUnit.handlingunitstocklocationid := coalesce(usp_ProcessStockLocation_BatchAddHandlingUnit.handlingunitstocklocationid, v_id);
     END LOOP;
 END $$;
 
@@ -235,11 +250,11 @@ BEGIN
     v_location := coalesce(v_parent.locationid, $4, v_item.locationid);
     INSERT INTO dbo.stocklocationmovement (itemstocklocationid, movementtypeid, fromstocklocationstocklocationid, fromlocationid,
             tostocklocationstocklocationid, tolocationid, isstockcage, ishandlingunit, isdeliverypallet, isdispatchpallet,
-            itemstocklocationtypeid, picklistid, haspicklistid, picklistref, addeddatetime, addeddate)
+            itemstocklocationtypeid, picklistid, haspicklistid, picklistref, addeddatetime, addeddate, addedbyuid)
     VALUES (v_item.stocklocationid, 2, v_item.parentstocklocationid, v_item.locationid, v_parent.stocklocationid, v_location,
             v_item.stocklocationtypeid = 3, v_item.stocklocationtypeid = 7, v_item.stocklocationtypeid = 2,
             v_item.stocklocationtypeid = 8, v_item.stocklocationtypeid, $5, CASE WHEN $5 IS NOT NULL THEN 1 ELSE 0 END,
-            (SELECT p.picklistref FROM dbo.picklist p WHERE p.picklistid = $5), localtimestamp, current_date);
+            (SELECT p.picklistref FROM dbo.picklist p WHERE p.picklistid = $5), localtimestamp, current_date, dbo.fn_CurrentDBUserID());
     UPDATE dbo.stocklocation s SET parentstocklocationid = v_parent.stocklocationid, parentstocklocationname = v_parent.stocklocationname,
         locationid = v_location, handlingunitstocklocationid = CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
         isparenthandlingunit = coalesce(v_parent.stocklocationtypeid = 7, false),
@@ -454,14 +469,14 @@ RETURNS SETOF dbo."usp_getstocklocation_handlingunitlist_row" LANGUAGE sql STABL
            t."locationid",
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
            t."parentstocklocationid",
-           t."parentstocklocationname",
+           dbo.stocklocation_fullname(t."parentstocklocationid"),
            t."stocklocationid",
            t."stocklocationname",
            t."consignmentclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."isinternal",
-           t."stockcagecount",
-           t."assetcount",
+           (SELECT count(*)::int FROM dbo.stocklocation c WHERE c.parentstocklocationid = t.stocklocationid AND c.stocklocationtypeid = 3),
+           (SELECT coalesce(sum(c.assetcount), 0)::int FROM dbo.stocklocation c WHERE c.parentstocklocationid = t.stocklocationid AND c.stocklocationtypeid = 3),
            t."islastadded"
     FROM dbo."stocklocation" t
     WHERE t."stocklocationtypeid" = 7 AND ($4 IS NULL OR upper(t."stocklocationname") = upper(btrim($4)))
@@ -612,6 +627,8 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE A
       AND ($8 IS NULL OR t."stockcagefailurecategoryid" = $8)
       AND ($9 IS NULL OR t."stockcagemodelgroupid" = $9)
       AND ($10 IS NULL OR t."consignmentclientid" = $10)
+      AND (nullif(btrim($11), '') IS NULL OR upper(dbo.stocklocation_fullname(t."handlingunitstocklocationid")) = upper(btrim($11)))
+      AND ($12 IS NULL OR t."stocklocationstocklocationid" = $12)
       AND ($14 IS NULL OR t."assettypeid" = $14)
       AND ($19 IS NULL OR t."stockcageownerclientid" = $19)
       AND ($20 IS NULL OR t."stockcagereturnreasonid" = $20)

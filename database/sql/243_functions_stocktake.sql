@@ -180,7 +180,7 @@ BEGIN
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
 END $$;
 
--- Completes a cage (or place) of the stocktake: what is still pending is Missing.
+-- Completes a cage (or place) of the stocktake: what is still pending is Missing when the answer is Yes.
 CREATE FUNCTION dbo.usp_ProcessStocktakeStockLocation_Complete(stocktakestocklocationid integer DEFAULT NULL, ynanswerid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE l dbo.stocktakestocklocation;
@@ -190,8 +190,10 @@ BEGIN
     IF l.iscomplete THEN
         RAISE EXCEPTION '*''%'' is complete already', l.stocklocationname;
     END IF;
-    UPDATE dbo.stocktakeasset s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
-    UPDATE dbo.stocktakeitem s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
+    IF (SELECT a.isyes FROM dbo.ynanswer a WHERE a.ynanswerid = $2) THEN
+        UPDATE dbo.stocktakeasset s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
+        UPDATE dbo.stocktakeitem s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
+    END IF;
     UPDATE dbo.stocktakestocklocation x SET iscomplete = true, isnotcomplete = false, isnotcompleteorcancelled = false, ynanswerid = $2,
         completeddatetime = localtimestamp
     WHERE x.stocktakestocklocationid = $1;

@@ -307,51 +307,69 @@ RETURNS SETOF dbo."usp_getstocklocation_deliverypalletcheckin_row" LANGUAGE sql 
     ORDER BY t."stocklocationid"
 $$;
 
--- (was generated) Silos/StockLocationMovement_List
+-- (was generated) Silos/StockLocationMovement_List: filtered on its parameters; a move from or into a handling unit
+-- shows the handling unit and the place it stands in (Stock Item Movements and its CSV export).
 CREATE TYPE dbo."usp_getstocklocationmovement_list_row" AS ("fromhandlingunitstocklocationname" text, "fromlocationname" text, "fromstocklocationstocklocationname" text, "haspicklistid" integer, "itemstocklocationid" integer, "movementid" integer, "movementtypename" text, "picklistid" integer, "tohandlingunitstocklocationname" text, "tolocationname" text, "tostocklocationstocklocationname" text, "itemstocklocationname" text, "hasstocktakeid" integer, "picklistref" text, "stocktakeid" integer, "stocktakeref" text, "addedbyuid" integer, "addedbyuserinitials" text, "addeddatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "dispatchorderid" integer, "dispatchorderno" integer, "fromlocationid" integer, "fromstocklocationstocklocationid" integer, "isdeliverypallet" boolean, "isdispatchpallet" boolean, "ishandlingunit" boolean, "isinternal" boolean, "isstockcage" boolean, "itemstocklocationtypeid" integer, "itemstocklocationtypename" text, "movementtypeid" integer, "stockcageownerclientid" integer, "stockcageownerclientname" text, "tolocationid" integer, "tostocklocationstocklocationid" integer, "salesorderid" integer, "hasdropdown" boolean);
 CREATE FUNCTION dbo."usp_getstocklocationmovement_list"("fromhandlingunitstocklocationname" text DEFAULT NULL, "tohandlingunitstocklocationname" text DEFAULT NULL, "itemstocklocationname" text DEFAULT NULL, "picklistref" text DEFAULT NULL, "stocktakeref" text DEFAULT NULL, "addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "fromstocklocationstocklocationid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "itemstocklocationtypeid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "stockcageownerclientid" integer DEFAULT NULL, "tolocationid" integer DEFAULT NULL, "tostocklocationstocklocationid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocklocationmovement_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."fromhandlingunitstocklocationname",
+    SELECT m.* FROM (
+    SELECT coalesce(t."fromhandlingunitstocklocationname", fh."stocklocationname") AS fromhandlingunitstocklocationname,
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."fromlocationid"),
-           dbo.stocklocation_fullname(t."fromstocklocationstocklocationid"),
+           dbo.stocklocation_fullname(coalesce(fh."parentstocklocationid", t."fromstocklocationstocklocationid")) AS fromstocklocationstocklocationname,
            t."haspicklistid",
            t."itemstocklocationid",
-           t."movementid",
+           coalesce(t."movementid", t."stocklocationmovementid") AS movementid,
            (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = t."movementtypeid"),
            t."picklistid",
-           t."tohandlingunitstocklocationname",
+           coalesce(t."tohandlingunitstocklocationname", th."stocklocationname") AS tohandlingunitstocklocationname,
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."tolocationid"),
-           dbo.stocklocation_fullname(t."tostocklocationstocklocationid"),
-           dbo.stocklocation_fullname(t."itemstocklocationid"),
+           dbo.stocklocation_fullname(coalesce(th."parentstocklocationid", t."tostocklocationstocklocationid")) AS tostocklocationstocklocationname,
+           dbo.stocklocation_fullname(t."itemstocklocationid") AS itemstocklocationname,
            t."hasstocktakeid",
            t."picklistref",
            t."stocktakeid",
            t."stocktakeref",
            t."addedbyuid",
-           t."addedbyuserinitials",
+           coalesce(t."addedbyuserinitials", (SELECT u."userinitials" FROM dbo."dbuser" u WHERE u."dbuserid" = t."addedbyuid")),
            t."addeddatetime",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatchorderid",
-           t."dispatchorderno",
+           coalesce(t."consignmentclientid", i."consignmentclientid") AS consignmentclientid,
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = coalesce(t."consignmentclientid", i."consignmentclientid")),
+           coalesce(t."dispatchorderid", i."dispatchorderid"),
+           coalesce(t."dispatchorderno", (SELECT o."dispatchorderno" FROM dbo."dispatchorder" o WHERE o."dispatchorderid" = i."dispatchorderid")) AS dispatchorderno,
            t."fromlocationid",
-           t."fromstocklocationstocklocationid",
+           coalesce(fh."parentstocklocationid", t."fromstocklocationstocklocationid") AS fromstocklocationstocklocationid,
            t."isdeliverypallet",
            t."isdispatchpallet",
            t."ishandlingunit",
-           t."isinternal",
+           t."isinternal" OR coalesce(i."isinternal", false) AS isinternal,
            t."isstockcage",
-           t."itemstocklocationtypeid",
-           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = t."itemstocklocationtypeid"),
+           coalesce(t."itemstocklocationtypeid", i."stocklocationtypeid") AS itemstocklocationtypeid,
+           (SELECT x."stocklocationtypename" FROM dbo."stocklocationtype" x WHERE x."stocklocationtypeid" = coalesce(t."itemstocklocationtypeid", i."stocklocationtypeid")),
            t."movementtypeid",
-           t."stockcageownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
+           coalesce(t."stockcageownerclientid", i."stockcageownerclientid") AS stockcageownerclientid,
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = coalesce(t."stockcageownerclientid", i."stockcageownerclientid")),
            t."tolocationid",
-           t."tostocklocationstocklocationid",
+           coalesce(th."parentstocklocationid", t."tostocklocationstocklocationid") AS tostocklocationstocklocationid,
            t."salesorderid",
            t."hasdropdown"
     FROM dbo."stocklocationmovement" t
-    ORDER BY t."stocklocationmovementid"
+    LEFT JOIN dbo."stocklocation" i ON i."stocklocationid" = t."itemstocklocationid"
+    -- a move from or into a handling unit: the handling unit, and the place it stands in
+    LEFT JOIN dbo."stocklocation" fh ON fh."stocklocationid" = t."fromstocklocationstocklocationid" AND fh."stocklocationtypeid" = 7
+    LEFT JOIN dbo."stocklocation" th ON th."stocklocationid" = t."tostocklocationstocklocationid" AND th."stocklocationtypeid" = 7) m
+    WHERE (nullif(btrim($1), '') IS NULL OR upper(m.fromhandlingunitstocklocationname) = upper(btrim($1)))
+      AND (nullif(btrim($2), '') IS NULL OR upper(m.tohandlingunitstocklocationname) = upper(btrim($2)))
+      AND (nullif(btrim($3), '') IS NULL OR upper(m.itemstocklocationname) = upper(btrim($3)))
+      AND (nullif(btrim($4), '') IS NULL OR upper(m.picklistref) = upper(btrim($4)))
+      AND (nullif(btrim($5), '') IS NULL OR upper(m.stocktakeref) = upper(btrim($5)))
+      AND ($6 IS NULL OR m.addeddatetime >= $6) AND ($7 IS NULL OR m.addeddatetime < $7 + 1)
+      AND ($8 IS NULL OR m.addedbyuid = $8) AND ($9 IS NULL OR m.consignmentclientid = $9)
+      AND ($10 IS NULL OR m.dispatchorderno = $10) AND ($11 IS NULL OR m.fromlocationid = $11)
+      AND ($12 IS NULL OR m.fromstocklocationstocklocationid = $12) AND (NOT coalesce($13, false) OR m.isinternal)
+      AND ($14 IS NULL OR m.itemstocklocationtypeid = $14) AND ($15 IS NULL OR m.movementtypeid = $15)
+      AND ($16 IS NULL OR m.stockcageownerclientid = $16) AND ($17 IS NULL OR m.tolocationid = $17)
+      AND ($18 IS NULL OR m.tostocklocationstocklocationid = $18)
+    ORDER BY m.movementid
 $$;
 
 -- (was generated) Silos/StocktakeAsset_FullList

@@ -123,8 +123,8 @@ RETURNS integer LANGUAGE sql IMMUTABLE AS $$
 $$;
 
 -- Checks in the asset of an AssetCheckIn row (saved by usp_SaveAssetCheckIn from the conveyor's call):
--- in Check In mode the asset is checked in through usp_ProcessSalesOrderLine_CheckIn, its line is put on
--- the conveyor, and the row gets the lane it goes to; otherwise the row gets the error and the error lane.
+-- in Check In mode the asset is checked in through usp_ProcessSalesOrderLine_CheckIn onto the configured
+-- delivery pallet (its order's expected line where there is one), its line is put on the conveyor, and the row gets the lane it goes to; otherwise the row gets the error and the error lane.
 -- Called again on a row checked in (AssetCheckInFileImport, once its photos are stored), it marks it complete.
 CREATE FUNCTION dbo.usp_ProcessAssetCheckIn_Complete(INOUT AssetCheckinID integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -132,6 +132,8 @@ DECLARE
     r dbo.AssetCheckIn;
     v_mode dbo.ConveyorMode;
     v_pallet text;
+    v_palletid integer;
+    v_orderid integer;
     v_lineid integer;
     v_assetid integer;
     v_lane text;
@@ -149,6 +151,8 @@ BEGIN
     END IF;
     SELECT m.* INTO v_mode FROM dbo.Config c JOIN dbo.ConveyorMode m ON m.ConveyorModeID = c.ConveyorModeID ORDER BY c.ConfigID LIMIT 1;
     SELECT c.DeliveryPalletStockLocationName INTO v_pallet FROM dbo.Config c ORDER BY c.ConfigID LIMIT 1;
+    SELECT p.StockLocationID, p.SalesOrderID INTO v_palletid, v_orderid FROM dbo.StockLocation p
+    WHERE p.StockLocationTypeID = 2 AND upper(p.StockLocationName) = upper(btrim(v_pallet));
 
     IF NOT coalesce(v_mode.IsCheckIn, false) THEN
         v_error := 'The conveyor is not in Check In mode';
@@ -159,9 +163,11 @@ BEGIN
             v_warning := 'Asset Serial No ' || btrim(r.AssetSerialNo) || ' was already on the conveyor';
             UPDATE dbo.SalesOrderLine l SET IsConveyor = false WHERE l.IsConveyor AND upper(l.AssetSerialNo) = upper(btrim(r.AssetSerialNo));
         END IF;
+        SELECT m.SalesOrderLineID INTO v_lineid FROM dbo.usp_GetSalesOrderLine_AssetMatchTypeID(r.AssetSerialNo, SalesOrderID => v_orderid) m;
         v_lineid := dbo.usp_ProcessSalesOrderLine_CheckIn(AssetSerialNo => r.AssetSerialNo, ModuleSerialNo => r.ModuleSerialNo,
             ManufactureYear => r.ManufactureYear, ManufacturerSerialNo => r.ManufacturerSerialNo,
-            AssetCheckInID => r.AssetCheckInID, WebUID => r.WebUID);
+            AssetCheckInID => r.AssetCheckInID, WebUID => r.WebUID, SalesOrderID => v_orderid,
+            DeliveryPalletStockLocationID => v_palletid, SalesOrderLineID => v_lineid);
         SELECT l.AssetID INTO v_assetid FROM dbo.SalesOrderLine l WHERE l.SalesOrderLineID = v_lineid;
         v_lane := dbo.fn_ConveyorLaneNo(v_assetid, v_mode.ConveyorModeID, true);
         IF v_lane IS NULL THEN
@@ -298,7 +304,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_conveyorlist_row" LANGUAGE sql STABLE A
            t."labelclientname", t."manufacturerid", t."manufacturername",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
            t."trafficlightid", t."salesorderlineid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
+           dbo.stocklocation_fullname(t."deliverypalletstocklocationid"),
            t."checkedindatetime", t."assetid", t."conveyorstocklocationname",
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")

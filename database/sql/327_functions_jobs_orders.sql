@@ -196,7 +196,7 @@ BEGIN
     UPDATE dbo.AssetServiceItem i SET AssetSerialNo = l.AssetSerialNo, SalesOrderNo = l.SalesOrderNo, AssetModelID = l.AssetModelID,
            AssetTypeID = l.AssetTypeID, ConsignmentClientID = l.ConsignmentClientID, IsInStock = coalesce(l.IsInStock, false),
            CompositeFailureCode = (SELECT f.FailureCode FROM dbo.FailureCategory f WHERE f.FailureCategoryID = i.FailureCategoryID),
-           IsLast = i.AssetServiceItemID = (SELECT x.AssetServiceItemID FROM dbo.AssetServiceItem x WHERE x.SalesOrderLineID = i.SalesOrderLineID
+           IsLast = i.AssetServiceItemID IS NOT DISTINCT FROM (SELECT x.AssetServiceItemID FROM dbo.AssetServiceItem x WHERE x.SalesOrderLineID = i.SalesOrderLineID
                                             AND x.ProcessedDateTime IS NOT NULL ORDER BY x.ProcessedDateTime DESC, x.AssetServiceItemID DESC LIMIT 1)
     FROM dbo.SalesOrderLine l
     WHERE l.SalesOrderLineID = i.SalesOrderLineID;
