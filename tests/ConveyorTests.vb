@@ -69,17 +69,20 @@ Public Class ConveyorTests
     logic.Login_PostButton_Click(Nothing, Nothing)
     Shows(green, fields.LoginResponseTextBox)
 
-    ' The mode comes from the settings as Conveyor Settings saves them; the service keeps it until the
-    ' save expires its cache.
+    ' The mode and check-in delivery pallet come from the settings as Conveyor Settings saves them; the service
+    ' keeps them until the save expires its cache.
+    Dim client = NewClient(_db, "Conveyor client")
+    Dim order = RunSql(_db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo) VALUES (@p0, @p0) RETURNING SalesOrderID", client)
+    Dim pallet = "D" & CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, SalesOrderID, IsActive) VALUES (2, @p0, true) RETURNING StockLocationID", order))
     For Each mode In {Enums.ConveyorMode.PostCheckInReSort, Enums.ConveyorMode.CheckIn}
-      Assert.True(_dal.Config_ConveyorModeID.Execute(mode).Success)
+      Assert.True(_dal.Config_ConveyorModeID.Execute(mode, pallet).Success)
       Assert.False(WebServiceHelper.ExpireAllCache().IsCriticalError)
       logic.ConveyorMode_GetButton_Click(Nothing, Nothing)
       Assert.Contains($"""conveyorModeID"": {CInt(mode)},", CStr(fields.ConveyorModeResponseTextBox.Value))
     Next
     Assert.Contains("""conveyorModeName"": ""Check In""", CStr(fields.ConveyorModeResponseTextBox.Value))
 
-    ' A check-in puts the asset on the conveyor and is listed with its lane among the API calls.
+    ' A check-in puts the asset on the conveyor, on that pallet and its order, and is listed with its lane among the API calls.
     Dim serial = "CNV" & Guid.NewGuid().ToString("N").Substring(0, 8)
     logic.AssetCheckIn_ClearButton_Click(Nothing, Nothing)
     fields.AssetSerialNoTextBox.Value = serial
@@ -87,7 +90,9 @@ Public Class ConveyorTests
     Shows(green, fields.AssetCheckInResponseTextBox)
     Dim checkIn = _dal.AssetCheckIn_List.Get(Date.Today, Date.Today).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
     Assert.Equal("Success", checkIn.Field(Of String)("ConveyorStatusName"))
-    Assert.Contains(_dal.SalesOrderLine_ConveyorList.Get().Data.AsEnumerable(), Function(r) r.Field(Of String)("AssetSerialNo") = serial)
+    Dim onConveyor = _dal.SalesOrderLine_ConveyorList.Get().Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
+    Assert.Equal(pallet, onConveyor.Field(Of String)("DeliveryPalletStockLocationName"))
+    Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("ConsignmentClientName"))
 
     ' Re-sorting in check-in mode, or an unknown serial number, gets the service's refusal.
     logic.ConveyorLane_ByAssetSerialNo_ClearButton_Click(Nothing, Nothing)

@@ -60,4 +60,15 @@ Public Class JobTests
     Assert.Contains("unverified user(s) deleted", logged.Data.Rows(0).Field(Of String)(Silos.EventLog.Fields.NOTES))
   End Sub
 
+  ''' <summary>AssetServiceItem_CodeAndFailureRefresh (job 547): a line none of whose steps is processed yet has no last step.</summary>
+  <Fact>
+  Public Sub CodeAndFailureRefreshTakesALineWithNoProcessedStep()
+    OpenDal(_db)
+    Dim line = RunSql(_db, "INSERT INTO dbo.SalesOrderLine (AssetSerialNo) VALUES ('CF-' || @p0) RETURNING SalesOrderLineID", Guid.NewGuid().ToString("N").Substring(0, 8))
+    RunSql(_db, "INSERT INTO dbo.AssetServiceItem (SalesOrderLineID) VALUES (@p0), (@p0)", line)
+    Dim result = JobManager.Execute(Nothing, DBScheduleJobDef.ExecProcAssetServiceItemCodeAndFailureRefresh, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(result.Result = EventStatus.Success, result.JobErrorMessage)
+    Assert.Equal(0L, RunSql(_db, "SELECT count(*) FROM dbo.AssetServiceItem WHERE SalesOrderLineID = @p0 AND IsLast", line))
+  End Sub
+
 End Class

@@ -78,6 +78,41 @@ Public Class StockScreensTests
     Assert.Equal(2, items.Data.Rows.Cast(Of DataRow)().Single().Field(Of Integer)(Silos.StockLocation_ItemReportList.Fields.ASSETCOUNT))
   End Sub
 
+  ''' <summary>
+  ''' Handling Units, Stock Cages and Stock Item Movements name stock locations by their own names: a batch of units names its
+  ''' first; each lists its place, its cages and when it was added; a cage moved from one unit into the other lists that unit and
+  ''' its place, and the movements list and its CSV keep to the filter, naming the cage, units and place.
+  ''' </summary>
+  <Fact>
+  Public Sub HandlingUnitsCagesAndMovementsAreNamedByTheirStockLocations()
+    Dim dal = OpenDal(_db)
+    Dim locationId = CInt(RunSql(_db, "INSERT INTO dbo.Location (LocationName) VALUES ('Store ' || @p0) RETURNING LocationID", Guid.NewGuid().ToString("N").Substring(0, 6)))
+    Dim rack = "RACK-" & locationId
+    Dim place = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, @p0, @p1, true) RETURNING StockLocationID", locationId, rack))
+    Dim added = dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 2, True, locationId, place)
+    Assert.True(added.Success, added.ErrorMessage)
+    Dim first = "H" & CInt(added.ReturnValue), second = "H" & (CInt(added.ReturnValue) + 1)
+    Dim cage = "C" & CInt(dal.StockLocation_AddStockCage.Execute(Nothing, 1, locationId, ParentStockLocationName:=first).ReturnValue)
+    Assert.True(dal.StockLocation_StockCageParentStockLocationID.Execute(second, CInt(cage.Substring(1))).Success)
+
+    Dim units = dal.StockLocation_HandlingUnitList.Get(False, locationId).Data.AsEnumerable().ToList()
+    Assert.Equal({first, second}, units.Select(Function(r) r.Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.STOCKLOCATIONNAME)))
+    Assert.All(units, Sub(r) Assert.Equal(rack, r.Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.PARENTSTOCKLOCATIONNAME)))
+    Assert.Equal({0, 1}, units.Select(Function(r) r.Field(Of Integer)(Silos.StockLocation_HandlingUnitList.Fields.STOCKCAGECOUNT)))
+    Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), units(0).Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.ADDEDTEXT))
+    Dim cageRow = dal.StockLocation_StockCageList.Get(False, locationId, HandlingUnitStockLocationName:=second, StockLocationStockLocationID:=place).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(rack, cageRow.Field(Of String)(Silos.StockLocation_StockCageList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME))
+
+    Dim moved = dal.StockLocationMovement_List.Get(ToHandlingUnitStockLocationName:=second).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({cage, first, rack}, {moved.Field(Of String)(Silos.StockLocationMovement_List.Fields.ITEMSTOCKLOCATIONNAME), moved.Field(Of String)(Silos.StockLocationMovement_List.Fields.FROMHANDLINGUNITSTOCKLOCATIONNAME), moved.Field(Of String)(Silos.StockLocationMovement_List.Fields.TOSTOCKLOCATIONSTOCKLOCATIONNAME)})
+    Dim csv = GALROREN.Common.Helpers.CSVReportHelper.ExportStockLocationMovement_List(Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, second, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, Nothing, Nothing)
+    Assert.False(csv.IsCriticalError, csv.CriticalErrorMessage)
+    Dim lines = IO.File.ReadAllLines(csv.Information)
+    Assert.Equal(2, lines.Length)
+    Dim cells = lines(1).Replace("""", "").Replace("=", "").Split(","c)
+    Assert.All({cage, first, second, rack}, Sub(name) Assert.Contains(name, cells))
+  End Sub
+
   ''' <summary>A packet saved with two items (the editors' procedures) lists both items under the packet for its client only.</summary>
   <Fact>
   Public Sub PacketItemsAreListedForThePacketsClient()

@@ -91,6 +91,20 @@ Public Class StocktakeTests
     Assert.True(_dal.StockTake.Get(stocktake.ReturnValue).Data.Rows(0).Field(Of Boolean)(Silos.StockTake.Fields.ISCOMPLETE))
   End Sub
 
+  ''' <summary>Completing a stocktake's cage marks its still pending asset Missing only when "Mark Pending Assets As Missing?" is Yes.</summary>
+  <Fact>
+  Public Sub PendingAssetIsMissingOnlyWhenTheCompleteAnswerIsYes()
+    For Each answer In {5, 4} ' No, then Yes
+      Dim cage = CagedAsset("PND-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+      Dim stocktake = _dal.StockTake.Save(1, Nothing, 3, Nothing)
+      Dim line = _dal.StocktakeStockLocation_StockCage.Save(stocktake.ReturnValue, Nothing, cage)
+      Assert.True(_dal.StocktakeStockLocation_Complete.Execute(line.ReturnValue, answer).Success)
+      _dal.ExpireAllCache()
+      Dim asset = _dal.StocktakeAsset_FullList.Get(False, False, Nothing, stocktake.ReturnValue, Nothing, cage).Data.Rows(0)
+      Assert.Equal(If(answer = 4, "Missing", "Pending"), asset.Field(Of String)(Silos.StocktakeAsset_FullList.Fields.STOCKTAKEITEMSTATUSNAME))
+    Next
+  End Sub
+
   Private Function OpenScreen(Of TFields)(configuration As Type, spawn As RalnoRo.WinForms.Interfaces.ISpawnParameters) As TFields
     Ui.OnUI(_form, Function()
                      App.MainForm.OpenScreen(configuration, spawn, False)
