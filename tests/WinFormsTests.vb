@@ -81,23 +81,31 @@ Public Class WinFormsTests
         Assert.Equal(PermissionType.ReadOnly, display.ControlPermissions.CurrentPermissionType)
     End Sub
 
-    <Fact>
-    Public Sub GridThatTakesNoNewRowsOffersNoBlankRow()
-        ' A grid made without its insertable flag (Stocktake Details' Stock Cages) shows only its rows, though its DataBinder sets IsInsertable.
-        Dim grid As New RalnoRo.WinForms.Controls.Grids.Grid("Grid", GetType(WinFormsTests), Nothing, PermissionType.Editable)
+    Private Class InputColumns
+        Public Shared ReadOnly Property Name As New RalnoRo.WinForms.Controls.Grids.GridColumn("Name", RalnoRo.WinForms.Controls.Grids.ColumnType.TextBox, "Name")
+    End Class
+
+    Private Class DisplayColumns
+        Public Shared ReadOnly Property Name As New RalnoRo.WinForms.Controls.Grids.GridColumn("Name", RalnoRo.WinForms.Controls.Grids.ColumnType.Text, "Name", designPermissionType:=PermissionType.ReadOnly)
+        Public Shared ReadOnly Property Open As New RalnoRo.WinForms.Controls.Grids.GridColumn("OPENBUTTON", RalnoRo.WinForms.Controls.Grids.ColumnType.Button, "Open >>")
+    End Class
+
+    <Theory>
+    <InlineData(GetType(InputColumns), 2)>
+    <InlineData(GetType(DisplayColumns), 1)>
+    Public Sub GridMadeWithoutInsertFlagTakesNewRowsOnceSwitchedOnWhereAColumnTakesInput(columnsType As Type, rowCount As Integer)
+        ' Nominal Codes and a stocktake's Warehouse Stock Locations switch IsInsertable on after loading; Stock Cages has only display columns.
+        Dim grid As New RalnoRo.WinForms.Controls.Grids.Grid("Grid", columnsType, Nothing, PermissionType.Editable)
         Using form As New System.Windows.Forms.Form
             form.Controls.Add(grid)
             form.Show()
             Dim table As New DataTable
             table.Columns.Add("Name", GetType(String))
             table.Rows.Add("C1")
-            Dim view = CType(grid.Controls(0), Telerik.WinControls.UI.RadGridView).GridControl
-            grid.RefreshGrid(table)
-            view.Columns.Add(New System.Windows.Forms.DataGridViewTextBoxColumn With {.DataPropertyName = "Name"})
-            grid.RefreshGrid(table)
             grid.IsInsertable = True
+            grid.RefreshGrid(table)
             grid.ControlPermissions.RuntimePermissionType = PermissionType.Enabled
-            Assert.Equal(1, view.Rows.Count)
+            Assert.Equal(rowCount, CType(grid.Controls(0), Telerik.WinControls.UI.RadGridView).GridControl.Rows.Count)
         End Using
     End Sub
 

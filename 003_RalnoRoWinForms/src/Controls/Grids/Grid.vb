@@ -38,9 +38,8 @@ Namespace Controls.Grids
             _columnsType = columnsType
             Me.KeyColumnName = keyColumnName
             ' The flag after the security group: the maintenance lists (Titles, Hauliers, VAT rates ...)
-            ' take new rows in the grid's last row; a grid made without it takes none, whatever its DataBinder sets.
+            ' take new rows in the grid's last row; a DataBinder may switch IsInsertable on later.
             Me.IsInsertable = isInsertable
-            _isDesignInsertable = isInsertable
             Controls.Add(TelerikGrid)
             Dock = DockStyle.Fill
             ' The screens' permission argument is the grid's state before its rows load: the runtime
@@ -62,7 +61,6 @@ Namespace Controls.Grids
 
         Public ReadOnly Property KeyColumnName As String
         Public Property IsInsertable As Boolean
-        Private ReadOnly _isDesignInsertable As Boolean
         Public Property IsDirty As Boolean
         Public Property IsInitialised As Boolean
         Public Property Data As DataTable
@@ -329,7 +327,8 @@ Namespace Controls.Grids
         Public Overrides Sub ApplyFullAccess()
             MyBase.ApplyFullAccess()
             TelerikGrid.ReadOnly = False
-            TelerikGrid.AllowAddNewRow = IsInsertable AndAlso _isDesignInsertable
+            ' A grid with no column to type into (Stocktake Details' Stock Cages) offers no blank row.
+            TelerikGrid.AllowAddNewRow = IsInsertable AndAlso TelerikGrid.Columns.Any(Function(c) c.IsVisible AndAlso Not c.ReadOnly AndAlso Not TypeOf c Is ButtonGridColumn)
         End Sub
 
         Public Overrides Sub ApplyReadOnly()
