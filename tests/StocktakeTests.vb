@@ -15,8 +15,10 @@ Public Class StocktakeTests
 
   Private ReadOnly _form As GALROREN.Main.Screens.MainForm
   Private ReadOnly _dal As AppDBService
+  Private ReadOnly _db As DatabaseFixture
 
   Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    _db = db
     window.LogIn(db)
     _form = window.Form
     _dal = APSV.DataLayer
@@ -103,6 +105,16 @@ Public Class StocktakeTests
       Dim asset = _dal.StocktakeAsset_FullList.Get(False, False, Nothing, stocktake.ReturnValue, Nothing, cage).Data.Rows(0)
       Assert.Equal(If(answer = 4, "Missing", "Pending"), asset.Field(Of String)(Silos.StocktakeAsset_FullList.Fields.STOCKTAKEITEMSTATUSNAME))
     Next
+  End Sub
+
+  ''' <summary>A stocktake by warehouse stock location is offered its location's places (its Warehouse Stock Locations grid's choices).</summary>
+  <Fact>
+  Public Sub StockLocationStocktakeIsOfferedTheLocationsPlaces()
+    Dim rack = "RACK-" & Guid.NewGuid().ToString("N").Substring(0, 6)
+    RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, 1, @p0, true)", rack)
+    _dal.ExpireAllCache()
+    Dim places = _dal.StockLocation_StockLocationList.Get(False, 1, Nothing, True, Nothing, Nothing).Data
+    Assert.Contains(rack, places.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StockLocation_StockLocationList.Fields.STOCKLOCATIONNAME)))
   End Sub
 
   Private Function OpenScreen(Of TFields)(configuration As Type, spawn As RalnoRo.WinForms.Interfaces.ISpawnParameters) As TFields

@@ -175,7 +175,8 @@ BEGIN
         isstockcage = s.stocklocationtypeid = 3, ishandlingunit = s.stocklocationtypeid = 7, isdispatchpallet = s.stocklocationtypeid = 8,
         isnotdeliverypallet = s.stocklocationtypeid <> 2, stockcagestocklocationid = CASE WHEN s.stocklocationtypeid = 3 THEN s.stocklocationid END,
         handlingunitstocklocationid = CASE WHEN s.stocklocationtypeid = 7 THEN s.stocklocationid END,
-        addeddatetime = localtimestamp, canbedeleted = true
+        addeddatetime = localtimestamp, canbedeleted = true,
+        addedbyuserinitials = (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID())
     WHERE i.stocktakeitemid = usp_SaveStocktakeItem.stocktakeitemid;
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
 END $$;

@@ -447,7 +447,7 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_stockcagelist_row" LANGUAGE sql
     ORDER BY t."stocktakestocklocationid"
 $$;
 
--- Warehouse places (stock locations and delivery areas) by their own names.
+-- Warehouse places (stock locations and delivery areas) by their own names; each is Not Unknown unless named 'Unknown'.
 -- (was generated) Silos/StockLocation_StockLocationList
 CREATE TYPE dbo."usp_getstocklocation_stocklocationlist_row" AS ("isactive" boolean, "locationid" integer, "stocklocationid" integer, "stocklocationname" text, "isnotunknown" boolean, "dayssincelaststocktake" text, "laststocktakedate" date, "isexcludefromstorageinvoicing" boolean);
 CREATE FUNCTION dbo."usp_getstocklocation_stocklocationlist"("isactive" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "isnotunknown" boolean DEFAULT NULL, "laststocktakedatefrom" date DEFAULT NULL, "laststocktakedateto" date DEFAULT NULL)
@@ -456,7 +456,7 @@ RETURNS SETOF dbo."usp_getstocklocation_stocklocationlist_row" LANGUAGE sql STAB
            t."locationid",
            t."stocklocationid",
            t."stocklocationname",
-           t."isnotunknown",
+           upper(t."stocklocationname") <> 'UNKNOWN',
            t."dayssincelaststocktake",
            t."laststocktakedate",
            t."isexcludefromstorageinvoicing"
