@@ -136,7 +136,8 @@ BEGIN
         hasresort = nullif($13, '') IS NOT NULL, hasnoresort = nullif($13, '') IS NULL
     FROM dbo.asset a WHERE a.assetid = v_asset AND s.stocktakeassetid = v_id;
     IF nullif($13, '') IS NOT NULL THEN
-        UPDATE dbo.salesorderline x SET stockcagestocklocationname = $13, stocklayerstocklocationname = $14
+        UPDATE dbo.salesorderline x SET stockcagestocklocationname = $13, stocklayerstocklocationname = coalesce(nullif($14, ''),
+            CASE WHEN upper(x.stockcagestocklocationname) = upper(btrim($13)) THEN x.stocklayerstocklocationname END) -- its own cage: its layer
         WHERE x.salesorderlineid = (SELECT a.salesorderlineid FROM dbo.asset a WHERE a.assetid = v_asset);
         PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(assetid => v_asset);
     END IF;

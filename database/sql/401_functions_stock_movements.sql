@@ -14,17 +14,18 @@ RETURNS SETOF dbo."usp_getstocklocationmovement_reportlist_row" LANGUAGE sql STA
     FROM dbo.usp_getstocklocationmovement_list($6, $16, $10, $13, $15, $1, $2, $3, $4, $5, $7, $8, $9, $11, $12, $14, $17, $18) m
 $$;
 
--- Silos/StocktakeStockLocation_TempStockCageStockLocationID: the stocktake's cage, its layers and where it stands.
+-- Silos/StocktakeStockLocation_TempStockCageStockLocationID: the cage a stocktake's scanned assets go to (its temporary cage, else
+-- the cage counted), its layers and where it stands.
 CREATE TYPE dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid_row" AS ("layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "stocktakestocklocationid" integer);
 CREATE FUNCTION dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid"("stocktakestocklocationid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocktakestocklocation_tempstockcagestocklocationid_row" LANGUAGE sql STABLE AS $$
-    SELECT coalesce(t."layercount", c."layercount"),
-           coalesce(t."parentstocklocationfullname", dbo.stocklocation_fullname(c."parentstocklocationid")),
-           t."stockcagestocklocationid",
+    SELECT c."layercount",
+           dbo.stocklocation_fullname(c."parentstocklocationid"),
+           c."stocklocationid",
            c."stocklocationname",
            t."stocktakestocklocationid"
     FROM dbo."stocktakestocklocation" t
-    LEFT JOIN dbo."stocklocation" c ON c."stocklocationid" = t."stockcagestocklocationid"
+    LEFT JOIN dbo."stocklocation" c ON c."stocklocationid" = coalesce(t."tempstockcagestocklocationid", t."stockcagestocklocationid")
     WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
     ORDER BY t."stocktakestocklocationid"
 $$;
