@@ -15,8 +15,10 @@ Public Class StocktakeTests
 
   Private ReadOnly _form As GALROREN.Main.Screens.MainForm
   Private ReadOnly _dal As AppDBService
+  Private ReadOnly _db As DatabaseFixture
 
   Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    _db = db
     window.LogIn(db)
     _form = window.Form
     _dal = APSV.DataLayer
@@ -89,6 +91,30 @@ Public Class StocktakeTests
     Assert.Null(Press(screen.CompleteStocktakeButton, "Yes"))
     _dal.ExpireAllCache()
     Assert.True(_dal.StockTake.Get(stocktake.ReturnValue).Data.Rows(0).Field(Of Boolean)(Silos.StockTake.Fields.ISCOMPLETE))
+  End Sub
+
+  ''' <summary>Completing a stocktake's cage marks its still pending asset Missing only when "Mark Pending Assets As Missing?" is Yes.</summary>
+  <Fact>
+  Public Sub PendingAssetIsMissingOnlyWhenTheCompleteAnswerIsYes()
+    For Each answer In {5, 4} ' No, then Yes
+      Dim cage = CagedAsset("PND-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+      Dim stocktake = _dal.StockTake.Save(1, Nothing, 3, Nothing)
+      Dim line = _dal.StocktakeStockLocation_StockCage.Save(stocktake.ReturnValue, Nothing, cage)
+      Assert.True(_dal.StocktakeStockLocation_Complete.Execute(line.ReturnValue, answer).Success)
+      _dal.ExpireAllCache()
+      Dim asset = _dal.StocktakeAsset_FullList.Get(False, False, Nothing, stocktake.ReturnValue, Nothing, cage).Data.Rows(0)
+      Assert.Equal(If(answer = 4, "Missing", "Pending"), asset.Field(Of String)(Silos.StocktakeAsset_FullList.Fields.STOCKTAKEITEMSTATUSNAME))
+    Next
+  End Sub
+
+  ''' <summary>A stocktake by warehouse stock location is offered its location's places (its Warehouse Stock Locations grid's choices).</summary>
+  <Fact>
+  Public Sub StockLocationStocktakeIsOfferedTheLocationsPlaces()
+    Dim rack = "RACK-" & Guid.NewGuid().ToString("N").Substring(0, 6)
+    RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, 1, @p0, true)", rack)
+    _dal.ExpireAllCache()
+    Dim places = _dal.StockLocation_StockLocationList.Get(False, 1, Nothing, True, Nothing, Nothing).Data
+    Assert.Contains(rack, places.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StockLocation_StockLocationList.Fields.STOCKLOCATIONNAME)))
   End Sub
 
   Private Function OpenScreen(Of TFields)(configuration As Type, spawn As RalnoRo.WinForms.Interfaces.ISpawnParameters) As TFields

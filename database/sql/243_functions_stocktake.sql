@@ -136,7 +136,8 @@ BEGIN
         hasresort = nullif($13, '') IS NOT NULL, hasnoresort = nullif($13, '') IS NULL
     FROM dbo.asset a WHERE a.assetid = v_asset AND s.stocktakeassetid = v_id;
     IF nullif($13, '') IS NOT NULL THEN
-        UPDATE dbo.salesorderline x SET stockcagestocklocationname = $13, stocklayerstocklocationname = $14
+        UPDATE dbo.salesorderline x SET stockcagestocklocationname = $13, stocklayerstocklocationname = coalesce(nullif($14, ''),
+            CASE WHEN upper(x.stockcagestocklocationname) = upper(btrim($13)) THEN x.stocklayerstocklocationname END) -- its own cage: its layer
         WHERE x.salesorderlineid = (SELECT a.salesorderlineid FROM dbo.asset a WHERE a.assetid = v_asset);
         PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(assetid => v_asset);
     END IF;
@@ -175,12 +176,13 @@ BEGIN
         isstockcage = s.stocklocationtypeid = 3, ishandlingunit = s.stocklocationtypeid = 7, isdispatchpallet = s.stocklocationtypeid = 8,
         isnotdeliverypallet = s.stocklocationtypeid <> 2, stockcagestocklocationid = CASE WHEN s.stocklocationtypeid = 3 THEN s.stocklocationid END,
         handlingunitstocklocationid = CASE WHEN s.stocklocationtypeid = 7 THEN s.stocklocationid END,
-        addeddatetime = localtimestamp, canbedeleted = true
+        addeddatetime = localtimestamp, canbedeleted = true,
+        addedbyuserinitials = (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID())
     WHERE i.stocktakeitemid = usp_SaveStocktakeItem.stocktakeitemid;
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
 END $$;
 
--- Completes a cage (or place) of the stocktake: what is still pending is Missing.
+-- Completes a cage (or place) of the stocktake: what is still pending is Missing when the answer is Yes.
 CREATE FUNCTION dbo.usp_ProcessStocktakeStockLocation_Complete(stocktakestocklocationid integer DEFAULT NULL, ynanswerid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE l dbo.stocktakestocklocation;
@@ -190,8 +192,10 @@ BEGIN
     IF l.iscomplete THEN
         RAISE EXCEPTION '*''%'' is complete already', l.stocklocationname;
     END IF;
-    UPDATE dbo.stocktakeasset s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
-    UPDATE dbo.stocktakeitem s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
+    IF (SELECT a.isyes FROM dbo.ynanswer a WHERE a.ynanswerid = $2) THEN
+        UPDATE dbo.stocktakeasset s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
+        UPDATE dbo.stocktakeitem s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
+    END IF;
     UPDATE dbo.stocktakestocklocation x SET iscomplete = true, isnotcomplete = false, isnotcompleteorcancelled = false, ynanswerid = $2,
         completeddatetime = localtimestamp
     WHERE x.stocktakestocklocationid = $1;
