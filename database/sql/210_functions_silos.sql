@@ -633,18 +633,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/AssetPreCheckInItem
-CREATE FUNCTION dbo."usp_saveassetprecheckinitem"("assetprecheckinid" integer DEFAULT NULL, INOUT "assetprecheckinitemid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "workreqatcheckinynanswerid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."assetprecheckinitem" AS t ("assetprecheckinid", "assetserialno", "workreqatcheckinynanswerid") VALUES ($1, $3, $4) RETURNING t."assetprecheckinitemid" INTO "usp_saveassetprecheckinitem"."assetprecheckinitemid";
-    ELSE
-        UPDATE dbo."assetprecheckinitem" AS t SET "assetprecheckinid" = $1, "assetserialno" = $3, "workreqatcheckinynanswerid" = $4 WHERE t."assetprecheckinitemid" = $2;
-    END IF;
-END $$;
-
--- Silos/AssetPreCheckInItem
 CREATE FUNCTION dbo."usp_deleteassetprecheckinitem"("assetprecheckinitemid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -664,95 +652,6 @@ RETURNS SETOF dbo."usp_getassetprecheckinitem_byassetserialno_row" LANGUAGE sql 
            t."workreqatcheckinynanswerisyes"
     FROM dbo."assetprecheckinitem" t
     WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
-    ORDER BY t."assetprecheckinitemid"
-$$;
-
--- Silos/AssetPreCheckInItem_ExportList
-CREATE TYPE dbo."usp_getassetprecheckinitem_exportlist_row" AS ("addedbyuid" integer, "addedbyuserdisplayname" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetprecheckinitemid" integer, "assetprecheckinstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkedinbyuid" integer, "checkedinbyuserdisplayname" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "returnreasonid" integer, "returnreasonname" text, "trackingcode" text, "trafficlightid" integer, "workreqatcheckinisyes" text, "filterassetprecheckinstatusid" integer);
-CREATE FUNCTION dbo."usp_getassetprecheckinitem_exportlist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "checkedinfromdate" date DEFAULT NULL, "checkedintodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "checkedinbyuid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "trackingcode" text DEFAULT NULL, "filterassetprecheckinstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetprecheckinitem_exportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedbyuid",
-           t."addedbyuserdisplayname",
-           t."addeddatetime",
-           t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetprecheckinitemid",
-           (SELECT x."assetprecheckinstatusname" FROM dbo."assetprecheckinstatus" x WHERE x."assetprecheckinstatusid" = t."assetprecheckinstatusid"),
-           t."assetserialno",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."checkedinbyuid",
-           t."checkedinbyuserdisplayname",
-           t."checkedindatetime",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."returnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."trackingcode",
-           t."trafficlightid",
-           t."workreqatcheckinisyes",
-           t."filterassetprecheckinstatusid"
-    FROM dbo."assetprecheckinitem" t
-    WHERE ($7 IS NULL OR upper(t."assetserialno") = upper($7))
-    ORDER BY t."assetprecheckinitemid"
-$$;
-
--- Silos/AssetPreCheckInItem_FullList
-CREATE TYPE dbo."usp_getassetprecheckinitem_fulllist_row" AS ("addedbyuid" integer, "addedbyuserdisplayname" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetprecheckinitemid" integer, "assetprecheckinstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkedinbyuid" integer, "checkedinbyuserdisplayname" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "returnreasonid" integer, "returnreasonname" text, "trackingcode" text, "trafficlightid" integer, "workreqatcheckinisyes" text, "assetid" integer, "filterassetprecheckinstatusid" integer, "hassalesorderlineid" integer);
-CREATE FUNCTION dbo."usp_getassetprecheckinitem_fulllist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "checkedinfromdate" date DEFAULT NULL, "checkedintodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "checkedinbyuid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "trackingcode" text DEFAULT NULL, "filterassetprecheckinstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetprecheckinitem_fulllist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedbyuid",
-           t."addedbyuserdisplayname",
-           t."addeddatetime",
-           t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetprecheckinitemid",
-           (SELECT x."assetprecheckinstatusname" FROM dbo."assetprecheckinstatus" x WHERE x."assetprecheckinstatusid" = t."assetprecheckinstatusid"),
-           t."assetserialno",
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."checkedinbyuid",
-           t."checkedinbyuserdisplayname",
-           t."checkedindatetime",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."returnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."trackingcode",
-           t."trafficlightid",
-           t."workreqatcheckinisyes",
-           t."assetid",
-           t."filterassetprecheckinstatusid",
-           t."hassalesorderlineid"
-    FROM dbo."assetprecheckinitem" t
-    WHERE ($7 IS NULL OR upper(t."assetserialno") = upper($7))
-    ORDER BY t."assetprecheckinitemid"
-$$;
-
--- Silos/AssetPreCheckInItem_Search
-CREATE TYPE dbo."usp_getassetprecheckinitem_search_row" AS ("assetserialno" text, "consignmentclientid" integer, "hasunusedprecheckinitem" boolean, "parentassetinstanceid" integer, "returnreasonid" integer, "returnreasonname" text, "workreqatcheckinynanswerisyes" boolean);
-CREATE FUNCTION dbo."usp_getassetprecheckinitem_search"("assetserialno" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "parentassetinstanceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetprecheckinitem_search_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."consignmentclientid",
-           t."hasunusedprecheckinitem",
-           t."parentassetinstanceid",
-           t."returnreasonid",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."workreqatcheckinynanswerisyes"
-    FROM dbo."assetprecheckinitem" t
-    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
-    ORDER BY t."assetprecheckinitemid"
-$$;
-
--- Silos/AssetPreCheckInItem_SummaryList
-CREATE TYPE dbo."usp_getassetprecheckinitem_summarylist_row" AS ("assetprecheckinitemcount" integer, "assetprecheckinstatusid" integer, "assetprecheckinstatusname" text);
-CREATE FUNCTION dbo."usp_getassetprecheckinitem_summarylist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetprecheckinitem_summarylist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetprecheckinitemcount",
-           t."assetprecheckinstatusid",
-           (SELECT x."assetprecheckinstatusname" FROM dbo."assetprecheckinstatus" x WHERE x."assetprecheckinstatusid" = t."assetprecheckinstatusid")
-    FROM dbo."assetprecheckinitem" t
     ORDER BY t."assetprecheckinitemid"
 $$;
 
@@ -4924,45 +4823,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetserialnolist_row" LANGUAGE sql STA
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_AuditTrail
-CREATE TYPE dbo."usp_getsalesorderline_audittrail_row" AS ("auditname" text, "audittext" text, "salesorderlineid" integer, "assetserviceitemid" integer, "salesorderno" integer, "weighbridgeticketname" text, "assetid" integer, "clientid" integer, "filerefid" integer, "hasfilerefid" integer, "hasdestructioncertificateid" integer, "destructioncertificateid" integer, "hasdropdown" boolean, "shortnotes" text, "hasnotes" boolean, "hassalesorderlinefileid" integer, "salesorderlinefileid" integer, "dispatchorderid" integer, "hasdispatchorderid" integer, "hassalesorderid" integer, "salesorderid" integer, "hasservicecontractid" integer, "servicecontractid" integer, "hasreverserepairchildassetid" integer, "hasreverserepairparentassetid" integer, "reverserepairchildassetid" integer, "reverserepairparentassetid" integer, "hasrepatassetactionid" integer, "repatassetactionid" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_audittrail"("salesorderlineid" integer DEFAULT NULL, "assetid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_audittrail_row" LANGUAGE sql STABLE AS $$
-    SELECT t."auditname",
-           t."audittext",
-           t."salesorderlineid",
-           t."assetserviceitemid",
-           t."salesorderno",
-           t."weighbridgeticketname",
-           t."assetid",
-           t."clientid",
-           t."filerefid",
-           t."hasfilerefid",
-           t."hasdestructioncertificateid",
-           t."destructioncertificateid",
-           t."hasdropdown",
-           t."shortnotes",
-           t."hasnotes",
-           t."hassalesorderlinefileid",
-           t."salesorderlinefileid",
-           t."dispatchorderid",
-           t."hasdispatchorderid",
-           t."hassalesorderid",
-           t."salesorderid",
-           t."hasservicecontractid",
-           t."servicecontractid",
-           t."hasreverserepairchildassetid",
-           t."hasreverserepairparentassetid",
-           t."reverserepairchildassetid",
-           t."reverserepairparentassetid",
-           t."hasrepatassetactionid",
-           t."repatassetactionid"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
-      AND ($2 IS NULL OR t."assetid" = $2)
     ORDER BY t."salesorderlineid"
 $$;
 

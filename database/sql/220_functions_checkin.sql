@@ -26,6 +26,9 @@ BEGIN
     IF $4 IS NULL OR btrim($4) = '' THEN
         RAISE EXCEPTION '*An asset serial number is required to check in';
     END IF;
+    IF btrim($15) <> '' AND dbo.stocklocation_stockcageid($15) IS NULL THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' does not exist', btrim($15);
+    END IF;
     SELECT o.ConsignmentClientID INTO v_clientid FROM dbo.SalesOrder o WHERE o.SalesOrderID = $2;
     IF v_assetid IS NULL THEN
         SELECT a.AssetID INTO v_assetid FROM dbo.Asset a WHERE upper(a.AssetSerialNo) = upper(btrim($4))
@@ -69,4 +72,5 @@ BEGIN
         AssetStatusID = CASE WHEN a.AssetStatusID IS NULL OR a.AssetStatusID IN (1, 2, 3, 4, 5, 28)
             THEN CASE WHEN $19 IS NULL THEN 26 ELSE 9 END ELSE a.AssetStatusID END -- 26: Checked In Service Contract Req
     WHERE a.AssetID = v_assetid;
+    PERFORM dbo.assetprecheckinitem_checkin(usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID); -- its pre-check-in item (400)
 END $$;

@@ -35,14 +35,18 @@ BEGIN
                     l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp);
         END IF;
         UPDATE dbo.asset a SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
-            isinstock = v_layer IS NOT NULL, isstocklayer = v_layer IS NOT NULL,
+            isinstock = v_layer IS NOT NULL, isstocklayer = v_layer IS NOT NULL, isallinstock = v_layer IS NOT NULL,
+            ischeckinphotoreq = l.ischeckinphotoreq, instockstocklocationno = (SELECT s.stocklocationno FROM dbo.stocklocation s WHERE s.stocklocationid = v_layer),
+            salesorderno = (SELECT coalesce(o.salesorderno, o.salesorderid) FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid),
+            compositedeliverydate = (SELECT coalesce(o.actualdeliverydatetime::date, o.scheduleddeliverydate) FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid),
+            ownerclientid = coalesce(l.ownerclientid, l.suggestedownerclientid, a.ownerclientid, l.consignmentclientid),
             instockstockcagestocklocationid = v_cage, instockstocklocationname = dbo.stocklocation_fullname(v_layer),
             instockstocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
             instockstocklayerstocklocationname = l.stocklayerstocklocationname,
             stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer), stocklocationfullname = dbo.stocklocation_fullname(v_layer),
             locationid = coalesce((SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage), a.locationid),
             assetstatusid = coalesce(a.assetstatusid, 9), salesorderlineid = l.salesorderlineid, hascheckinphoto = l.filerefid IS NOT NULL,
-            servicecontractid = l.servicecontractid, compositeownerclientid = coalesce(l.ownerclientid, l.suggestedownerclientid, a.compositeownerclientid),
+            servicecontractid = l.servicecontractid, compositeownerclientid = coalesce(l.ownerclientid, l.suggestedownerclientid, a.compositeownerclientid, l.consignmentclientid),
             servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = l.servicecontractid),
             assetmatchtypename = (SELECT y.assetmatchtypename FROM dbo.assetmatchtype y WHERE y.assetmatchtypeid = l.assetmatchtypeid)
         WHERE a.assetid = l.assetid;
@@ -55,7 +59,9 @@ BEGIN
             assetmodelname = (SELECT y.assetmodelname FROM dbo.assetmodel y WHERE y.assetmodelid = x.assetmodelid),
             servicetypeid = (SELECT y.servicetypeid FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
             servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
-            compositeownerclientid = coalesce(x.ownerclientid, x.suggestedownerclientid, x.compositeownerclientid),
+            compositeownerclientid = coalesce(x.ownerclientid, x.suggestedownerclientid, x.compositeownerclientid, x.consignmentclientid),
+            salesorderno = (SELECT coalesce(o.salesorderno, o.salesorderid) FROM dbo.salesorder o WHERE o.salesorderid = x.salesorderid),
+            compositedeliverydate = (SELECT coalesce(o.actualdeliverydatetime::date, o.scheduleddeliverydate) FROM dbo.salesorder o WHERE o.salesorderid = x.salesorderid),
             assetstatusid = (SELECT a.assetstatusid FROM dbo.asset a WHERE a.assetid = x.assetid)
         WHERE x.salesorderlineid = l.salesorderlineid;
         PERFORM dbo.usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals(salesorderlineid => l.salesorderlineid); -- its processing steps
@@ -203,10 +209,13 @@ BEGIN
         processeddatetime = (SELECT max(s.processeddatetime) FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid),
         processingcompletecount = (SELECT count(*)::int FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid
             AND s.processeddatetime IS NOT NULL),
-        canbeprocessed = x.checkedindate IS NOT NULL
+        canbeprocessed = x.checkedindate IS NOT NULL,
+        criticalfailurecategoryid = (SELECT s.failurecategoryid FROM dbo.assetserviceitem s JOIN dbo.failurecategory f ON f.failurecategoryid = s.failurecategoryid
+            WHERE s.salesorderlineid = x.salesorderlineid AND f.iscritical ORDER BY s.processeddatetime DESC LIMIT 1)
     WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL;
     UPDATE dbo.asset a SET assetstatusid = CASE WHEN x.hasprocessingcomplete THEN 15 ELSE a.assetstatusid END,
-        lastprocesseddatetime = x.processeddatetime, lastprocesseddate = x.processeddatetime::date
+        lastprocesseddatetime = x.processeddatetime, lastprocesseddate = x.processeddatetime::date,
+        criticalfailurecategoryid = x.criticalfailurecategoryid
     FROM dbo.salesorderline x WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL AND a.assetid = x.assetid;
 END $$;
 
@@ -219,6 +228,7 @@ BEGIN
     UPDATE dbo.assetserviceitem s SET serviceitemnotes = $2, serviceitemshortnotes = left($2, 50), repairsuccessynanswerid = $3,
         softwarecode = $4, posttestresulttext = $5, pretestresulttext = $6, compositefailurecode = $7,
         processeddatetime = localtimestamp, processedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
+        processedbyuid = dbo.fn_CurrentDBUserID(), failurecategoryid = f.failurecategoryid,
         assetserviceitemstatusname = CASE WHEN f.iscritical THEN 'Critical Fail' WHEN $3 IS NOT NULL THEN 'Pass After Repair'
             WHEN f.failurecategoryid IS NULL OR f.ispass THEN 'Pass' ELSE 'Non Critical Fail' END
     FROM (SELECT 1) one LEFT JOIN LATERAL (SELECT c.* FROM dbo.usp_GetFailureCategory_ByServiceItem(nullif($7, ''),

@@ -95,7 +95,10 @@ RETURNS SETOF dbo."usp_getasset_overviewlist_row" LANGUAGE sql STABLE AS $$
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
     FROM dbo."asset" t
-    WHERE ($2 IS NULL OR t."manufactureyear" = $2)
+    WHERE ($2 IS NULL OR t."manufactureyear" = $2) AND ($1 IS NULL OR t."locationid" = $1)
+      AND ($3 IS NULL OR t."isinstock" AND t."stockcagestocklocationid" = dbo.stocklocation_stockcageid($3))
+      AND ($4 IS NULL OR t."isinstock" AND t."stocklayerstocklocationid" IN (SELECT s.stocklocationid FROM dbo.stocklocation s
+           WHERE s.stocklocationtypeid = 4 AND s.stocklocationname = btrim($4)))
     ORDER BY t."assetid"
 $$;
 
@@ -120,13 +123,14 @@ RETURNS SETOF dbo."usp_getasset_query_row" LANGUAGE sql STABLE AS $$
            t."assetmatchtypetrafficlightid",
            t."trafficlightid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           t."isconveyor",
-           t."isnotconveyor",
+           coalesce(l.isconveyor, t."isconveyor"),
+           NOT coalesce(l.isconveyor, t."isconveyor"), -- on the conveyor while its line is
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
     FROM dbo."asset" t -- where its cage stands: a handling unit, or a place
     LEFT JOIN dbo.stocklocation c ON c.stocklocationid = t.stockcagestocklocationid AND t.isinstock
     LEFT JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
+    LEFT JOIN dbo.salesorderline l ON l.salesorderlineid = t.salesorderlineid
     WHERE ($1 IS NULL OR t."assetid" = $1)
     ORDER BY t."assetid"
 $$;
