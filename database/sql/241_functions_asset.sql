@@ -61,6 +61,7 @@ BEGIN
             servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
             compositeownerclientid = coalesce(x.ownerclientid, x.suggestedownerclientid, x.compositeownerclientid, x.consignmentclientid),
             salesorderno = (SELECT coalesce(o.salesorderno, o.salesorderid) FROM dbo.salesorder o WHERE o.salesorderid = x.salesorderid),
+            salesorderlinetext = (SELECT coalesce(o.salesorderno, o.salesorderid)::text FROM dbo.salesorder o WHERE o.salesorderid = x.salesorderid),
             compositedeliverydate = (SELECT coalesce(o.actualdeliverydatetime::date, o.scheduleddeliverydate) FROM dbo.salesorder o WHERE o.salesorderid = x.salesorderid),
             assetstatusid = (SELECT a.assetstatusid FROM dbo.asset a WHERE a.assetid = x.assetid)
         WHERE x.salesorderlineid = l.salesorderlineid;

@@ -18,7 +18,7 @@ BEGIN
         RETURNING t.assetprecheckinitemid INTO usp_SaveAssetPreCheckInItem.assetprecheckinitemid;
     END IF;
     UPDATE dbo.assetprecheckinitem t SET assetprecheckinid = $1, assetserialno = btrim($3), workreqatcheckinynanswerid = $4,
-        workreqatcheckinynanswer = y.ynanswername, workreqatcheckinisyes = y.ynanswername, workreqatcheckinynanswerisyes = y.ynanswername IS NOT DISTINCT FROM 'Yes',
+        workreqatcheckinynanswer = y.ynanswername, workreqatcheckinynanswerisyes = y.ynanswername IS NOT DISTINCT FROM 'Yes',
         consignmentclientid = p.consignmentclientid, trackingcode = p.trackingcode, returnreasonid = p.returnreasonid
     FROM dbo.assetprecheckin p LEFT JOIN dbo.ynanswer y ON y.ynanswerid = $4
     WHERE p.assetprecheckinid = $1 AND t.assetprecheckinitemid = usp_SaveAssetPreCheckInItem.assetprecheckinitemid;
@@ -70,7 +70,7 @@ RETURNS SETOF dbo."usp_getassetprecheckinitem_summarylist_row" LANGUAGE sql STAB
 $$;
 
 -- Pre Checked In Assets (the summary's >>) and its export: the items on the screen's filters.
-CREATE TYPE dbo."usp_getassetprecheckinitem_fulllist_row" AS ("addedbyuid" integer, "addedbyuserdisplayname" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetprecheckinitemid" integer, "assetprecheckinstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkedinbyuid" integer, "checkedinbyuserdisplayname" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "returnreasonid" integer, "returnreasonname" text, "trackingcode" text, "trafficlightid" integer, "workreqatcheckinisyes" text, "assetid" integer, "filterassetprecheckinstatusid" integer, "hassalesorderlineid" integer);
+CREATE TYPE dbo."usp_getassetprecheckinitem_fulllist_row" AS ("addedbyuid" integer, "addedbyuserdisplayname" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetprecheckinitemid" integer, "assetprecheckinstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkedinbyuid" integer, "checkedinbyuserdisplayname" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "returnreasonid" integer, "returnreasonname" text, "trackingcode" text, "trafficlightid" integer, "workreqatcheckinisyes" boolean, "assetid" integer, "filterassetprecheckinstatusid" integer, "hassalesorderlineid" integer);
 CREATE FUNCTION dbo.usp_GetAssetPreCheckInItem_FullList(addedfromdate date DEFAULT NULL, addedtodate date DEFAULT NULL, checkedinfromdate date DEFAULT NULL,
         checkedintodate date DEFAULT NULL, addedbyuid integer DEFAULT NULL, assetmodelid integer DEFAULT NULL, assetserialno text DEFAULT NULL,
         assettypeid integer DEFAULT NULL, checkedinbyuid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL, returnreasonid integer DEFAULT NULL,
@@ -83,7 +83,7 @@ RETURNS SETOF dbo."usp_getassetprecheckinitem_fulllist_row" LANGUAGE sql STABLE 
            t.checkedinbyuid, t.checkedinbyuserdisplayname, t.checkedindatetime, t.consignmentclientid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid), t.returnreasonid,
            (SELECT x.returnreasonname FROM dbo.returnreason x WHERE x.returnreasonid = t.returnreasonid), t.trackingcode, t.trafficlightid,
-           t.workreqatcheckinisyes, t.assetid, t.filterassetprecheckinstatusid, t.hassalesorderlineid
+           t.workreqatcheckinynanswerisyes, t.assetid, t.filterassetprecheckinstatusid, t.hassalesorderlineid
     FROM dbo.assetprecheckinitem t
     WHERE ($1 IS NULL OR t.addeddatetime::date >= $1) AND ($2 IS NULL OR t.addeddatetime::date <= $2)
       AND ($3 IS NULL OR t.checkedindatetime::date >= $3) AND ($4 IS NULL OR t.checkedindatetime::date <= $4)
@@ -94,7 +94,7 @@ RETURNS SETOF dbo."usp_getassetprecheckinitem_fulllist_row" LANGUAGE sql STABLE 
     ORDER BY t.assetprecheckinitemid
 $$;
 
-CREATE TYPE dbo."usp_getassetprecheckinitem_exportlist_row" AS ("addedbyuid" integer, "addedbyuserdisplayname" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetprecheckinitemid" integer, "assetprecheckinstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkedinbyuid" integer, "checkedinbyuserdisplayname" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "returnreasonid" integer, "returnreasonname" text, "trackingcode" text, "trafficlightid" integer, "workreqatcheckinisyes" text, "filterassetprecheckinstatusid" integer);
+CREATE TYPE dbo."usp_getassetprecheckinitem_exportlist_row" AS ("addedbyuid" integer, "addedbyuserdisplayname" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetprecheckinitemid" integer, "assetprecheckinstatusname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "checkedinbyuid" integer, "checkedinbyuserdisplayname" text, "checkedindatetime" timestamp, "consignmentclientid" integer, "consignmentclientname" text, "returnreasonid" integer, "returnreasonname" text, "trackingcode" text, "trafficlightid" integer, "workreqatcheckinisyes" boolean, "filterassetprecheckinstatusid" integer);
 CREATE FUNCTION dbo.usp_GetAssetPreCheckInItem_ExportList(addedfromdate date DEFAULT NULL, addedtodate date DEFAULT NULL, checkedinfromdate date DEFAULT NULL,
         checkedintodate date DEFAULT NULL, addedbyuid integer DEFAULT NULL, assetmodelid integer DEFAULT NULL, assetserialno text DEFAULT NULL,
         assettypeid integer DEFAULT NULL, checkedinbyuid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL, returnreasonid integer DEFAULT NULL,
