@@ -386,6 +386,7 @@ Public Class BusinessLogic
                     .ConsignmentClientID = Nothing
                 End If
                 WFSV.IsSuppressEvents = False
+                ConsignmentClientID_TextChanged(sender, e)
 
                 ' Any filter change discards the cached grid data. Once the screen is initialised
                 ' it also hides the grid and clears the clicked flag, so the grid never shows rows
@@ -454,6 +455,7 @@ Public Class BusinessLogic
                     .AssetTypeID = Nothing
                 End If
                 WFSV.IsSuppressEvents = False
+                AssetTypeID_TextChanged(sender, e)
 
                 Grid_DATA.CacheItem = Nothing
                 If _cfg.IsInitialised Then

@@ -202,15 +202,15 @@ Namespace SalesOrderLine_ServiceContractReq.Details
     Public Overrides Sub Refresh()
       Try
         Fields.Tabs.SuspendDrawing()
+        ' Filters are reloaded first, as the controls read the spawned client and asset type from
+        ' them, and also when the cached filter panel data no longer matches the fields.
+        If Not IsInitialised OrElse _dataBinder.IsDirty OrElse Not FILTER_PANEL_DATA.IsValid(Fields) Then
+          _dataBinder.RefreshMainFilters()
+        End If
+
         ' Controls are reloaded only on the first refresh or when the binder is dirty.
         If Not IsInitialised OrElse _dataBinder.IsDirty Then
           _dataBinder.RefreshControls()
-        End If
-
-        ' Filters are also reloaded when the cached filter panel data no longer matches the
-        ' fields.
-        If Not IsInitialised OrElse _dataBinder.IsDirty OrElse Not FILTER_PANEL_DATA.IsValid(Fields) Then
-          _dataBinder.RefreshMainFilters()
         End If
 
         ' While the filters are invalid, content stays hidden and the default tab is selected.
