@@ -18,16 +18,21 @@ Public Class AssetFlowTests
   End Sub
 
   ''' <summary>Checks an asset in on a new order into layer 1 of a new two-layer cage, as the check-in screen
-  ''' does (check in, then the order's totals); gives the cage's ID and the order line's.</summary>
-  Private Function CheckIn(serialNo As String, Optional serviceContractID As Integer? = Nothing) As (CageID As Integer, LineID As Integer)
-    Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-    Assert.True(order.Success, order.ExtendedErrorMessage)
+  ''' does (check in, then the order's totals); gives the cage's ID and the order line's. Without an order given, a new one.</summary>
+  Private Function CheckIn(serialNo As String, Optional serviceContractID As Integer? = Nothing, Optional salesOrderID As Integer? = Nothing,
+                           Optional isCheckInPhotoReq As Boolean = False) As (CageID As Integer, LineID As Integer)
+    If salesOrderID Is Nothing Then
+      Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+      Assert.True(order.Success, order.ExtendedErrorMessage)
+      salesOrderID = order.ReturnValue
+    End If
     Dim cage = _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1)
     Assert.True(cage.Success, cage.ExtendedErrorMessage)
-    Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.ReturnValue, AssetSerialNo:=serialNo, ServiceContractID:=serviceContractID,
-                                                   StockCageStockLocationName:="C" & cage.ReturnValue, StockLayerStockLocationName:="1")
+    Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=salesOrderID, AssetSerialNo:=serialNo, ServiceContractID:=serviceContractID,
+                                                   StockCageStockLocationName:="C" & cage.ReturnValue, StockLayerStockLocationName:="1",
+                                                   IsCheckInPhotoReq:=isCheckInPhotoReq)
     Assert.True(line.Success, line.ExtendedErrorMessage)
-    Dim totals = _dal.SalesOrder_CalcTotals.Execute(order.ReturnValue, Nothing, Nothing, Nothing, False, Nothing)
+    Dim totals = _dal.SalesOrder_CalcTotals.Execute(salesOrderID, Nothing, Nothing, Nothing, False, Nothing)
     Assert.True(totals.Success, totals.ExtendedErrorMessage)
     Return (cage.ReturnValue.Value, line.ReturnValue.Value)
   End Function
@@ -167,6 +172,95 @@ Public Class AssetFlowTests
     Assert.Equal(1, row.Field(Of Integer)(Silos.StockTake.Fields.TOTALSTOCKTAKEASSETCOUNT))
   End Sub
 
+  ' What check-in and processing leave on the asset for Asset Details, Asset Query, Asset Overview and the photo and
+  ' pre-check-in lists (issue 29).
+
+  <Fact>
+  Public Sub CheckInRefusesAStockCageThatDoesNotExist()
+    Dim refused = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=NewOrder(_db, "AF no cage").SalesOrderID, AssetSerialNo:="AF-NOCAGE",
+                                                      StockCageStockLocationName:="C999999", StockLayerStockLocationName:="1")
+    Assert.Equal(ErrorType.SQLValidation, refused.ErrorTypeID)
+    Assert.Contains("'C999999' does not exist", refused.ErrorMessage)
+    Assert.Equal(0, _dal.Asset_SimpleSearch.Get("AF-NOCAGE").Data.Rows.Count)
+  End Sub
+
+  ''' <summary>Asset Details shows the asset in stock with its order no, arrival date and owner (the order's client), its
+  ''' audit trail starts with the check-in, and Asset Query moves it (not on the conveyor).</summary>
+  <Fact>
+  Public Sub CheckedInAssetHasItsOrderOwnerAndStockOnAssetDetailsAndQuery()
+    Dim order = NewOrder(_db, "AF details")
+    Scalar(_db, "UPDATE dbo.SalesOrder SET ActualDeliveryDateTime = localtimestamp WHERE SalesOrderID = @p0", order.SalesOrderID)
+    CheckIn("AF-DETAILS", salesOrderID:=order.SalesOrderID)
+    Dim assetID = _dal.Asset_SimpleSearch.Get("AF-DETAILS").Data.Rows(0).Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)
+
+    Dim details = _dal.Asset_Editor.Get(assetID).Data.Rows(0)
+    Assert.True(details.Field(Of Boolean)(Silos.Asset_Editor.Fields.ISALLINSTOCK))
+    Assert.Equal(order.ClientID, details.Field(Of Integer?)(Silos.Asset_Editor.Fields.SALESORDERNO)) ' NewOrder numbers the order by its client
+    Assert.Equal(Date.Today, details.Field(Of Date)(Silos.Asset_Editor.Fields.COMPOSITEDELIVERYDATE))
+    Assert.Equal("AF details", details.Field(Of String)(Silos.Asset_Editor.Fields.OWNERCLIENTNAME))
+    Assert.StartsWith("Checked In", _dal.SalesOrderLine_AuditTrail.Get(Nothing, assetID).Data.Rows(0).Field(Of String)(Silos.SalesOrderLine_AuditTrail.Fields.AUDITNAME))
+    Assert.True(_dal.Asset_Query.Get(assetID).Data.Rows(0).Field(Of Boolean)(Silos.Asset_Query.Fields.ISNOTCONVEYOR))
+  End Sub
+
+  <Fact>
+  Public Sub AssetOverviewListsOnlyTheCageAndLayerAsked()
+    Dim placed = CheckIn("AF-OVERVIEW")
+    Dim serials = Function(layer As String) _dal.Asset_OverviewList.Get(Nothing, Nothing, "C" & placed.CageID, layer).Data.Rows.Cast(Of DataRow)() _
+                                            .Select(Function(r) r.Field(Of String)(Silos.Asset_OverviewList.Fields.ASSETSERIALNO)).ToList()
+    Assert.Equal({"AF-OVERVIEW"}, serials("1"))
+    Assert.Empty(serials("2"))
+  End Sub
+
+  ''' <summary>A critical fail gives the asset its critical failure category, and its audit trail the step with its notes.</summary>
+  <Fact>
+  Public Sub CriticalFailGivesTheAssetItsCriticalFailureCategory()
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim contract = _dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "AF crit " & tag, Nothing, False, Nothing, True)
+    Assert.True(_dal.ServiceItem.Save(contract.ReturnValue, Nothing, "Power", 2, False, False, False, Nothing, Nothing, True, Nothing).Success)
+    Dim category = _dal.FailureCategory.Save(Nothing, Nothing, "Dead " & tag, "F" & tag, True, 2, False, False, False)
+    Scalar(_db, "UPDATE dbo.FailureCategory SET IsCritical = true WHERE FailureCategoryID = @p0", category.ReturnValue)
+    Dim placed = CheckIn("AF-CRIT-" & tag, contract.ReturnValue)
+    Dim stepID = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID).Data.Rows(0).Field(Of Integer)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMID)
+    Assert.True(_dal.AssetServiceItem.Save(stepID, "dead", Nothing, Nothing, Nothing, Nothing, "F" & tag, Nothing, Nothing, Nothing).Success)
+    Assert.True(_dal.SalesOrderLine_CalcTotals.Execute(placed.LineID, False, Nothing, Nothing, False, Nothing).Success)
+
+    Dim assetID = _dal.Asset_SimpleSearch.Get("AF-CRIT-" & tag).Data.Rows(0).Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)
+    Assert.Equal("Dead " & tag, _dal.Asset_Editor.Get(assetID).Data.Rows(0).Field(Of String)(Silos.Asset_Editor.Fields.CRITICALFAILURECATEGORYNAME))
+    Assert.True(_dal.SalesOrderLine_AuditTrail.Get(Nothing, assetID).Data.Rows(1).Field(Of Boolean)(Silos.SalesOrderLine_AuditTrail.Fields.HASNOTES))
+  End Sub
+
+  <Fact>
+  Public Sub AssetCheckedInWithoutItsRequiredPhotoIsCheckInPhotoReq()
+    Dim contract = _dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "AF photo", Nothing, False, Nothing, True)
+    CheckIn("AF-PHOTO", contract.ReturnValue, isCheckInPhotoReq:=True)
+    Dim asset = _dal.Asset_SimpleSearch.Get("AF-PHOTO").Data.Rows(0)
+    Assert.True(asset.Field(Of Boolean)(Silos.Asset_SimpleSearch.Fields.ISCHECKINPHOTOREQ))
+    Dim status = _dal.Asset.Get(asset.Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)).Data.Rows(0).Field(Of Integer?)(Silos.Asset.Fields.ASSETSTATUSID)
+    Assert.Equal(24, status) ' Checked In Photo Req
+  End Sub
+
+  ''' <summary>A pre-checked-in item takes its packet's client and return reason; checking it in counts it Checked In on
+  ''' Pre Check In Summary, gives the line its return reason and, with Needs Work = Yes, puts it on Needs More Work.</summary>
+  <Fact>
+  Public Sub PreCheckedInItemReachesCheckInAndNeedsMoreWork()
+    Dim order = NewOrder(_db, "AF pre check in")
+    Dim reasonID = _dal.ReturnReason.Get(False).Data.Rows(0).Field(Of Integer)(Silos.ReturnReason.Fields.RETURNREASONID)
+    Dim packet = _dal.AssetPreCheckIn.Save(Nothing, reasonID, "TRK-AF", order.ClientID)
+    Assert.True(_dal.AssetPreCheckInItem.Save(packet.ReturnValue, Nothing, "AF-PRE", 4).Success) ' Needs Work at Check In: Yes
+    Dim checkedIn = Function() _dal.AssetPreCheckInItem_SummaryList.Get(Date.Today, Date.Today).Data.Rows.Cast(Of DataRow)() _
+                                   .Where(Function(r) r.Field(Of Integer?)(Silos.AssetPreCheckInItem_SummaryList.Fields.ASSETPRECHECKINSTATUSID) = 1) _
+                                   .Sum(Function(r) r.Field(Of Integer)(Silos.AssetPreCheckInItem_SummaryList.Fields.ASSETPRECHECKINITEMCOUNT))
+    Dim before = checkedIn()
+    Dim found = _dal.AssetPreCheckInItem_Search.Get("AF-PRE", order.ClientID).Data.Rows(0)
+    Assert.Equal(reasonID, found.Field(Of Integer?)(Silos.AssetPreCheckInItem_Search.Fields.RETURNREASONID))
+
+    Assert.True(_dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:="AF-PRE").Success)
+    _dal.ExpireAllCache()
+    Assert.Equal(before + 1, checkedIn())
+    Dim work = _dal.SalesOrderLine_MoreWorkReq.Get(ConsignmentClientID:=order.ClientID).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(reasonID, work.Field(Of Integer?)(Silos.SalesOrderLine_MoreWorkReq.Fields.RETURNREASONID))
+  End Sub
+
 End Class
 
 ' The asset area's editors as the user meets them: the boxes they ask for take input.
@@ -190,8 +284,10 @@ Public Class AssetFlowScreensTests
 
   Private ReadOnly _dal As AppDBService
   Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+  Private ReadOnly _db As DatabaseFixture
 
   Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    _db = db
     window.LogIn(db)
     _form = window.Form
     _dal = db.NewDataLayer()
@@ -230,6 +326,27 @@ Public Class AssetFlowScreensTests
     Dim totals = _dal.SalesOrderLine_AssetServiceItem.Get(line.ReturnValue).Data.Rows(0)
     Assert.Null(totals.Field(Of Integer?)(Silos.SalesOrderLine_AssetServiceItem.Fields.NEXTASSETSERVICEITEMID))
     Assert.NotNull(_dal.AssetServiceItem_List.Get(Nothing, line.ReturnValue).Data.Rows(0).Field(Of String)(Silos.AssetServiceItem_List.Fields.PROCESSEDTEXT))
+  End Sub
+
+  ''' <summary>Service Contract Req Details, opened from its summary with a client and asset type, enables its
+  ''' drop-down of that client's contracts of the type.</summary>
+  <Fact>
+  Public Sub ServiceContractReqDetailsOffersTheClientsContractsOfTheType()
+    Dim order = NewOrder(_db, "AFS contract req")
+    Dim contract = _dal.ServiceContract.Save(1, order.ClientID, True, Nothing, Nothing, "AFS req " & order.ClientID, 1, False, Nothing, True)
+    Assert.True(_dal.ServiceContract_Confirm.Execute(contract.ReturnValue, False).Success)
+    Ui.OnUI(_form, Function()
+                     RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.Configuration),
+                       New GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.SpawnParameters With {.AssetTypeID = 1, .ConsignmentClientID = order.ClientID}, False)
+                     Return True
+                   End Function)
+    Dim fields As GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.Fields = Nothing
+    Ui.WaitUntil(Function() Ui.OnUI(_form, Function()
+                                             fields = TryCast(TryCast(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)?.Configuration.Fields,
+                                                              GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.Fields)
+                                             Return fields IsNot Nothing
+                                           End Function), "Service Contract Req Details")
+    Assert.Equal(PermissionType.FullAccess, Ui.OnUI(_form, Function() fields.ServiceContractIDComboBox.ControlPermissions.CurrentPermissionType))
   End Sub
 
   ''' <summary>Add Stock Cage takes its consignment client and tick boxes; ticking Internal Use Only locks the asset type.</summary>

@@ -70,7 +70,8 @@ BEGIN
     END IF;
     UPDATE dbo.Asset AS a SET SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID,
         AssetStatusID = CASE WHEN a.AssetStatusID IS NULL OR a.AssetStatusID IN (1, 2, 3, 4, 5, 28)
-            THEN CASE WHEN $19 IS NULL THEN 26 ELSE 9 END ELSE a.AssetStatusID END -- 26: Checked In Service Contract Req
+            THEN CASE WHEN $19 IS NULL THEN 26 WHEN coalesce($18, false) AND $17 IS NULL THEN 24 ELSE 9 END
+            ELSE a.AssetStatusID END -- 26: Checked In Service Contract Req, 24: Checked In Photo Req (the photo still to take)
     WHERE a.AssetID = v_assetid;
     PERFORM dbo.assetprecheckinitem_checkin(usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID); -- its pre-check-in item (400)
 END $$;
