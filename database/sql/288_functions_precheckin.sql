@@ -1,5 +1,5 @@
 -- Asset Pre Check In (screens AssetPreCheckIn.Details/Editor, AssetPreCheckInItem.Editor), written by hand:
--- the items of a client's packets (the items carry no client of their own).
+-- the items of a client's packets.
 -- 210_functions_silos.sql leaves these procedures to this file.
 
 CREATE TYPE dbo."usp_getassetprecheckinitem_list_row" AS ("assetprecheckinid" integer, "assetprecheckinitemid" integer, "assetserialno" text, "workreqatcheckinynanswer" text, "consignmentclientid" integer);
