@@ -6,7 +6,7 @@
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderlineid integer DEFAULT NULL, isovernight boolean DEFAULT NULL,
         dispatchorderid integer DEFAULT NULL, assetid integer DEFAULT NULL, isupdated boolean DEFAULT NULL, salesorderid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
-DECLARE l record; v_cage integer; v_layer integer; v_old integer; v_oldcage integer;
+DECLARE l record; v_cage integer; v_layer integer; v_old integer; v_oldcage integer; v_orderno integer; v_arrival date;
 BEGIN
     FOR l IN SELECT x.* FROM dbo.salesorderline x
              WHERE (x.salesorderlineid = $1 OR x.assetid = $4 OR x.salesorderid = $6 OR x.dispatchorderid = $3
@@ -20,6 +20,8 @@ BEGIN
             RAISE EXCEPTION '*Stock Cage ''%'' has no layer ''%''', l.stockcagestocklocationname, l.stocklayerstocklocationname;
         END IF;
         SELECT a.stocklayerstocklocationid, a.stockcagestocklocationid INTO v_old, v_oldcage FROM dbo.asset a WHERE a.assetid = l.assetid;
+        SELECT coalesce(o.salesorderno, o.salesorderid), coalesce(o.actualdeliverydatetime::date, o.scheduleddeliverydate) INTO v_orderno, v_arrival
+        FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid; -- its order's no and arrival date
         IF v_layer IS DISTINCT FROM v_old AND v_layer IS NOT NULL THEN
             IF EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage AND (s.isclosed OR s.iscomplete))
                OR EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationid = v_layer AND s.isstocklayercomplete) THEN
@@ -27,18 +29,17 @@ BEGIN
             END IF;
             INSERT INTO dbo.movement (assetid, salesorderlineid, salesorderid, movementtypeid, fromstocklocationfullname,
                     tostocklocationfullname, tostocklocationid, toparentstocklocationid, istostocklayer, stockcagestocklocationid,
-                    assetserialno, assetmodelid, assettypeid, manufacturerid, consignmentclientid, servicecontractid, addeddatetime)
+                    assetserialno, assetmodelid, assettypeid, manufacturerid, consignmentclientid, servicecontractid, addeddatetime, salesorderno)
             VALUES (l.assetid, l.salesorderlineid, l.salesorderid, CASE WHEN v_old IS NULL THEN 1 ELSE 2 END,
                     coalesce(dbo.stocklocation_fullname(v_old), (SELECT d.stocklocationname FROM dbo.stocklocation d
                         WHERE d.stocklocationid = l.deliverypalletstocklocationid)),
                     dbo.stocklocation_fullname(v_layer), v_layer, v_cage, true, v_cage, l.assetserialno, l.assetmodelid, l.assettypeid,
-                    l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp);
+                    l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp, v_orderno);
         END IF;
         UPDATE dbo.asset a SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
             isinstock = v_layer IS NOT NULL, isstocklayer = v_layer IS NOT NULL, isallinstock = v_layer IS NOT NULL,
             ischeckinphotoreq = l.ischeckinphotoreq, instockstocklocationno = (SELECT s.stocklocationno FROM dbo.stocklocation s WHERE s.stocklocationid = v_layer),
-            salesorderno = (SELECT coalesce(o.salesorderno, o.salesorderid) FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid),
-            compositedeliverydate = (SELECT coalesce(o.actualdeliverydatetime::date, o.scheduleddeliverydate) FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid),
+            salesorderno = v_orderno, compositedeliverydate = v_arrival,
             ownerclientid = coalesce(l.ownerclientid, l.suggestedownerclientid, a.ownerclientid, l.consignmentclientid),
             instockstockcagestocklocationid = v_cage, instockstocklocationname = dbo.stocklocation_fullname(v_layer),
             instockstocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
@@ -60,9 +61,7 @@ BEGIN
             servicetypeid = (SELECT y.servicetypeid FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
             servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
             compositeownerclientid = coalesce(x.ownerclientid, x.suggestedownerclientid, x.compositeownerclientid, x.consignmentclientid),
-            salesorderno = (SELECT coalesce(o.salesorderno, o.salesorderid) FROM dbo.salesorder o WHERE o.salesorderid = x.salesorderid),
-            salesorderlinetext = (SELECT coalesce(o.salesorderno, o.salesorderid)::text FROM dbo.salesorder o WHERE o.salesorderid = x.salesorderid),
-            compositedeliverydate = (SELECT coalesce(o.actualdeliverydatetime::date, o.scheduleddeliverydate) FROM dbo.salesorder o WHERE o.salesorderid = x.salesorderid),
+            salesorderno = v_orderno, salesorderlinetext = v_orderno::text, compositedeliverydate = v_arrival,
             assetstatusid = (SELECT a.assetstatusid FROM dbo.asset a WHERE a.assetid = x.assetid)
         WHERE x.salesorderlineid = l.salesorderlineid;
         PERFORM dbo.usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals(salesorderlineid => l.salesorderlineid); -- its processing steps
