@@ -66,7 +66,7 @@ Public Class DispatchTests
   Public Sub DispatchOrderImportSplitsCommitsAndIsUndoneByItsOwnImport()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Dispatch import " & Guid.NewGuid().ToString("N").Substring(0, 6))
-    CheckIn(dal, order.SalesOrderID, "DIC-" & order.SalesOrderID, "DIM-1-" & order.SalesOrderID, "DIM-2-" & order.SalesOrderID)
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), "DIM-1-" & order.SalesOrderID, "DIM-2-" & order.SalesOrderID)
     Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
     Dim one = "DIM-1-" & order.SalesOrderID, two = "DIM-2-" & order.SalesOrderID
 
@@ -103,7 +103,7 @@ Public Class DispatchTests
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Dispatch pick " & Guid.NewGuid().ToString("N").Substring(0, 6))
     Dim serial = "DPK-" & order.SalesOrderID
-    CheckIn(dal, order.SalesOrderID, "DPC-" & order.SalesOrderID, serial)
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), serial)
     Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
     Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial))
     Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)

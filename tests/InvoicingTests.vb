@@ -27,7 +27,7 @@ Public Class InvoicingTests
   Public Sub InvoiceOfAnOrderIsPricedFromThePriceItemsAndTotalsFollowDebitAndCreditLines()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Priced client")
-    CheckIn(dal, order.SalesOrderID, "INV-" & order.SalesOrderID, "INV-1", "INV-2", "INV-3")
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), "INV-1", "INV-2", "INV-3")
     Dim price = dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing)
     Assert.True(price.Success, price.ErrorMessage)
     Dim priceId = CInt(price.ReturnValue)
@@ -63,7 +63,7 @@ Public Class InvoicingTests
   Public Sub InvoiceForAClientWithoutAPriceShowsTheProceduresMessage()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Unpriced client")
-    CheckIn(dal, order.SalesOrderID, "NP-" & order.SalesOrderID, "NOPRICE-1")
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), "NOPRICE-1")
 
     Dim added = dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing)
 
@@ -134,7 +134,7 @@ Public Class InvoicingTests
   Public Sub ActivityIsSummedAndAnOpenQueryHoldsTheStatementUntilResolved()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Query client")
-    CheckIn(dal, order.SalesOrderID, "QRY-" & order.SalesOrderID, "QRY-1", "QRY-2")
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), "QRY-1", "QRY-2")
     Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
     Assert.True(dal.ClientPriceItem.Save(7D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, 38, Nothing).Success)
     Assert.True(dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing).Success)

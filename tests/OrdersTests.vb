@@ -38,6 +38,11 @@ Friend Module OrdersData
     Return (clientId, orderId)
   End Function
 
+  ''' <summary>A new stock cage as the Stock Cages screen makes it; gives its name, C&lt;id&gt;.</summary>
+  Friend Function NewCage(db As DatabaseFixture) As String
+    Return "C" & CInt(Scalar(db, "INSERT INTO dbo.StockLocation (StockLocationTypeID) VALUES (3) RETURNING StockLocationID"))
+  End Function
+
   ''' <summary>Checks the serial numbers in on the order (the check-in screen's procedure) into the cage given.</summary>
   Friend Sub CheckIn(dal As AppDBService, salesOrderId As Integer, cage As String, ParamArray serials() As String)
     For Each serial In serials
@@ -148,7 +153,7 @@ Public Class OrdersTests
   Public Sub ApprovedAssetsAreDestroyedInBatchOnACertificateThatIsThenSigned()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Destruction client")
-    Dim cage = "DC-" & order.SalesOrderID
+    Dim cage = NewCage(_db)
     CheckIn(dal, order.SalesOrderID, cage, "DES-1", "DES-2")
     ' The Destruction Approval screen's list, with the parameters its Silo sends.
     Dim approvable = dal.SalesOrderLine_DestructionApprovalList.Get(SalesOrderID:=order.SalesOrderID, OriginatorClientID:=Nothing)
@@ -183,8 +188,7 @@ Public Class OrdersTests
   Public Sub DispatchOrderAssetsArePickedLoadedAndDispatched()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Dispatch client")
-    ' A stock cage as the Stock Cages screen makes it, named C<id>.
-    Dim cage = "C" & CInt(Scalar(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID) VALUES (3) RETURNING StockLocationID"))
+    Dim cage = NewCage(_db)
     CheckIn(dal, order.SalesOrderID, cage, "DSP-1", "DSP-2")
     ' The Dispatch Order screen's pick priorities (Enums.DispatchOrderPriority).
     Assert.Equal({"High", "Medium", "Low"}, dal.DispatchOrderPriority.Get().Data.AsEnumerable().Select(Function(r) r.Field(Of String)("PriorityName")))

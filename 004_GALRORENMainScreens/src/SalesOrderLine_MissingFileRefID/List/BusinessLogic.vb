@@ -136,14 +136,14 @@ Public Class BusinessLogic
       End If
       ' Clearing CacheItem forces Refresh to reload rather than reuse cached rows.
       ' IsFilterButtonClicked is set before Refresh so the reload counts as a user-requested
-      ' filter. If the cached data is not valid, the click has no effect after validation.
+      ' filter, also on the first click, when there are no cached rows yet.
       If Grid_DATA.IsValid Then
         ' reload the grid - basically everything on this screen
         Grid_DATA.CacheItem = Nothing
-        _cfg.IsFilterButtonClicked = True
-
-        _cfg.Refresh()
       End If
+      _cfg.IsFilterButtonClicked = True
+
+      _cfg.Refresh()
     End With
   End Sub
 
