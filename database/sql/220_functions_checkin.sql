@@ -27,6 +27,9 @@ BEGIN
     IF $4 IS NULL OR btrim($4) = '' THEN
         RAISE EXCEPTION '*An asset serial number is required to check in';
     END IF;
+    IF btrim($15) <> '' AND dbo.stocklocation_stockcageid($15) IS NULL THEN
+        RAISE EXCEPTION '*Stock Cage ''%'' does not exist', btrim($15);
+    END IF;
     SELECT o.ConsignmentClientID INTO v_clientid FROM dbo.SalesOrder o WHERE o.SalesOrderID = $2;
     SELECT * INTO v_match FROM dbo.usp_GetSalesOrderLine_AssetMatchTypeID($4, $5, $10, $11, $2);
     IF v_assetid IS NULL THEN
@@ -78,6 +81,8 @@ BEGIN
       AND EXISTS (SELECT 1 FROM dbo.ServiceContract s WHERE s.ServiceContractID = l.ServiceContractID AND s.IsRepatriation);
     UPDATE dbo.Asset AS a SET SalesOrderLineID = usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID,
         AssetStatusID = CASE WHEN a.AssetStatusID IS NULL OR a.AssetStatusID IN (1, 2, 3, 4, 5, 28)
-            THEN CASE WHEN $19 IS NULL THEN 26 ELSE 9 END ELSE a.AssetStatusID END -- 26: Checked In Service Contract Req
+            THEN CASE WHEN $19 IS NULL THEN 26 WHEN coalesce($18, false) AND $17 IS NULL THEN 24 ELSE 9 END
+            ELSE a.AssetStatusID END -- 26: Checked In Service Contract Req, 24: Checked In Photo Req (the photo still to take)
     WHERE a.AssetID = v_assetid;
+    PERFORM dbo.assetprecheckinitem_checkin(usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID); -- its pre-check-in item (400)
 END $$;

@@ -6,7 +6,7 @@
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderlineid integer DEFAULT NULL, isovernight boolean DEFAULT NULL,
         dispatchorderid integer DEFAULT NULL, assetid integer DEFAULT NULL, isupdated boolean DEFAULT NULL, salesorderid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
-DECLARE l record; v_cage integer; v_layer integer; v_old integer; v_oldcage integer; v_instock boolean;
+DECLARE l record; v_cage integer; v_layer integer; v_old integer; v_oldcage integer; v_instock boolean; v_orderno integer; v_arrival date;
 BEGIN
     FOR l IN SELECT x.* FROM dbo.salesorderline x
              WHERE (x.salesorderlineid = $1 OR x.assetid = $4 OR x.salesorderid = $6 OR x.dispatchorderid = $3
@@ -22,6 +22,8 @@ BEGIN
         SELECT a.stocklayerstocklocationid, a.stockcagestocklocationid INTO v_old, v_oldcage FROM dbo.asset a WHERE a.assetid = l.assetid;
         -- a destroyed or dispatched line stays out of stock
         v_instock := v_layer IS NOT NULL AND l.destroyeddate IS NULL AND l.dispatcheddate IS NULL AND NOT coalesce(l.isdestroyed, false);
+        SELECT coalesce(o.salesorderno, o.salesorderid), coalesce(o.actualdeliverydatetime::date, o.scheduleddeliverydate) INTO v_orderno, v_arrival
+        FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid; -- its order's no and arrival date
         IF v_layer IS DISTINCT FROM v_old AND v_layer IS NOT NULL THEN
             IF EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage AND (s.isclosed OR s.iscomplete))
                OR EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationid = v_layer AND s.isstocklayercomplete) THEN
@@ -29,22 +31,25 @@ BEGIN
             END IF;
             INSERT INTO dbo.movement (assetid, salesorderlineid, salesorderid, movementtypeid, fromstocklocationfullname,
                     tostocklocationfullname, tostocklocationid, toparentstocklocationid, istostocklayer, stockcagestocklocationid,
-                    assetserialno, assetmodelid, assettypeid, manufacturerid, consignmentclientid, servicecontractid, addeddatetime)
+                    assetserialno, assetmodelid, assettypeid, manufacturerid, consignmentclientid, servicecontractid, addeddatetime, salesorderno)
             VALUES (l.assetid, l.salesorderlineid, l.salesorderid, CASE WHEN v_old IS NULL THEN 1 ELSE 2 END,
                     coalesce(dbo.stocklocation_fullname(v_old), (SELECT d.stocklocationname FROM dbo.stocklocation d
                         WHERE d.stocklocationid = l.deliverypalletstocklocationid)),
                     dbo.stocklocation_fullname(v_layer), v_layer, v_cage, true, v_cage, l.assetserialno, l.assetmodelid, l.assettypeid,
-                    l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp);
+                    l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp, v_orderno);
         END IF;
         UPDATE dbo.asset a SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
-            isinstock = v_instock, isstocklayer = v_layer IS NOT NULL,
+            isinstock = v_instock, isstocklayer = v_layer IS NOT NULL, isallinstock = v_instock,
+            ischeckinphotoreq = l.ischeckinphotoreq, instockstocklocationno = (SELECT s.stocklocationno FROM dbo.stocklocation s WHERE s.stocklocationid = v_layer),
+            salesorderno = v_orderno, compositedeliverydate = v_arrival,
+            ownerclientid = coalesce(l.ownerclientid, l.suggestedownerclientid, a.ownerclientid, l.consignmentclientid),
             instockstockcagestocklocationid = v_cage, instockstocklocationname = dbo.stocklocation_fullname(v_layer),
             instockstocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer),
             instockstocklayerstocklocationname = l.stocklayerstocklocationname,
             stocklayerstocklocationfullname = dbo.stocklocation_fullname(v_layer), stocklocationfullname = dbo.stocklocation_fullname(v_layer),
             locationid = coalesce((SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage), a.locationid),
             assetstatusid = coalesce(a.assetstatusid, 9), salesorderlineid = l.salesorderlineid, hascheckinphoto = l.filerefid IS NOT NULL,
-            servicecontractid = l.servicecontractid, compositeownerclientid = coalesce(l.ownerclientid, l.suggestedownerclientid, a.compositeownerclientid),
+            servicecontractid = l.servicecontractid, compositeownerclientid = coalesce(l.ownerclientid, l.suggestedownerclientid, a.compositeownerclientid, l.consignmentclientid),
             servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = l.servicecontractid),
             assetmatchtypename = (SELECT y.assetmatchtypename FROM dbo.assetmatchtype y WHERE y.assetmatchtypeid = l.assetmatchtypeid)
         WHERE a.assetid = l.assetid;
@@ -57,7 +62,8 @@ BEGIN
             assetmodelname = (SELECT y.assetmodelname FROM dbo.assetmodel y WHERE y.assetmodelid = x.assetmodelid),
             servicetypeid = (SELECT y.servicetypeid FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
             servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
-            compositeownerclientid = coalesce(x.ownerclientid, x.suggestedownerclientid, x.compositeownerclientid),
+            compositeownerclientid = coalesce(x.ownerclientid, x.suggestedownerclientid, x.compositeownerclientid, x.consignmentclientid),
+            salesorderno = v_orderno, salesorderlinetext = v_orderno::text, compositedeliverydate = v_arrival,
             assetstatusid = (SELECT a.assetstatusid FROM dbo.asset a WHERE a.assetid = x.assetid)
         WHERE x.salesorderlineid = l.salesorderlineid;
         PERFORM dbo.usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals(salesorderlineid => l.salesorderlineid); -- its processing steps
@@ -205,10 +211,13 @@ BEGIN
         processeddatetime = (SELECT max(s.processeddatetime) FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid),
         processingcompletecount = (SELECT count(*)::int FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid
             AND s.processeddatetime IS NOT NULL),
-        canbeprocessed = x.checkedindate IS NOT NULL
+        canbeprocessed = x.checkedindate IS NOT NULL,
+        criticalfailurecategoryid = (SELECT s.failurecategoryid FROM dbo.assetserviceitem s JOIN dbo.failurecategory f ON f.failurecategoryid = s.failurecategoryid
+            WHERE s.salesorderlineid = x.salesorderlineid AND f.iscritical ORDER BY s.processeddatetime DESC LIMIT 1)
     WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL;
     UPDATE dbo.asset a SET assetstatusid = CASE WHEN x.hasprocessingcomplete THEN 15 ELSE a.assetstatusid END,
-        lastprocesseddatetime = x.processeddatetime, lastprocesseddate = x.processeddatetime::date
+        lastprocesseddatetime = x.processeddatetime, lastprocesseddate = x.processeddatetime::date,
+        criticalfailurecategoryid = x.criticalfailurecategoryid
     FROM dbo.salesorderline x WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL AND a.assetid = x.assetid;
 END $$;
 
@@ -221,6 +230,7 @@ BEGIN
     UPDATE dbo.assetserviceitem s SET serviceitemnotes = $2, serviceitemshortnotes = left($2, 50), repairsuccessynanswerid = $3,
         softwarecode = $4, posttestresulttext = $5, pretestresulttext = $6, compositefailurecode = $7,
         processeddatetime = localtimestamp, processedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
+        processedbyuid = dbo.fn_CurrentDBUserID(), failurecategoryid = f.failurecategoryid,
         assetserviceitemstatusname = CASE WHEN f.iscritical THEN 'Critical Fail' WHEN $3 IS NOT NULL THEN 'Pass After Repair'
             WHEN f.failurecategoryid IS NULL OR f.ispass THEN 'Pass' ELSE 'Non Critical Fail' END
     FROM (SELECT 1) one LEFT JOIN LATERAL (SELECT c.* FROM dbo.usp_GetFailureCategory_ByServiceItem(nullif($7, ''),
