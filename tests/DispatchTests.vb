@@ -102,7 +102,7 @@ Public Class DispatchTests
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Dispatch approval " & Guid.NewGuid().ToString("N").Substring(0, 6))
     Dim free = "DAF-" & order.SalesOrderID, doomed = "DAD-" & order.SalesOrderID
-    CheckIn(dal, order.SalesOrderID, "DAC-" & order.SalesOrderID, free, doomed)
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), free, doomed)
     Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(AssetSerialNo:=doomed, SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
     Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
     Dim listed = Function() dal.SalesOrderLine_DispatchApprovalList.Get(ConsignmentClientID:=order.ClientID, DispatchOrderID:=dispatchOrderId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")).ToList()
@@ -220,7 +220,7 @@ Public Class AssetDestructionScreenTests
   Public Sub FilterOnACageWithApprovedAssetsOffersDestroyAsset()
     Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
     Dim order = NewOrder(_db, "Operative destruction")
-    Dim cage = "ODC-" & order.SalesOrderID
+    Dim cage = NewCage(_db)
     CheckIn(dal, order.SalesOrderID, cage, "ODS-" & order.SalesOrderID)
     Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
     Ui.OnUI(_form, Function()

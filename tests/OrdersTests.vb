@@ -38,15 +38,15 @@ Friend Module OrdersData
     Return (clientId, orderId)
   End Function
 
-  ''' <summary>A new stock cage as the Stock Cages screen makes it; gives its name, C&lt;id&gt;.</summary>
+  ''' <summary>A new stock cage of one layer as Add Stock Cage makes it; gives its name, C&lt;id&gt;.</summary>
   Friend Function NewCage(db As DatabaseFixture) As String
-    Return "C" & CInt(Scalar(db, "INSERT INTO dbo.StockLocation (StockLocationTypeID) VALUES (3) RETURNING StockLocationID"))
+    Return "C" & CInt(Scalar(db, "SELECT dbo.usp_ProcessStockLocation_AddStockCage(layercount => 1)"))
   End Function
 
   ''' <summary>Checks the serial numbers in on the order (the check-in screen's procedure) into the cage given.</summary>
   Friend Sub CheckIn(dal As AppDBService, salesOrderId As Integer, cage As String, ParamArray serials() As String)
     For Each serial In serials
-      Dim r = dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=salesOrderId, AssetSerialNo:=serial, StockCageStockLocationName:=cage)
+      Dim r = dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=salesOrderId, AssetSerialNo:=serial, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1")
       Assert.True(r.Success, r.ErrorMessage)
     Next
   End Sub
