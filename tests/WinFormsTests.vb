@@ -125,6 +125,15 @@ Public Class WinFormsTests
         governed.ControlPermissions.StatePermissionType = PermissionType.NoAccess
         Assert.Equal(PermissionType.AccessDenied, governed.ControlPermissions.CurrentPermissionType)
 
+        ' A box designed read-only whose changes the screen handles (Client Report Text, ServiceItem's Active?) takes input; one nothing listens to stays a display box.
+        Dim handled As New RalnoRo.WinForms.Controls.CheckBoxes.CheckBox
+        Dim display As New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox
+        handled.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
+        display.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
+        AddHandler handled.ToggleStateChanged, Sub(s, e) Exit Sub
+        Assert.Equal(PermissionType.FullAccess, handled.ControlPermissions.CurrentPermissionType)
+        Assert.Equal(PermissionType.ReadOnly, display.ControlPermissions.CurrentPermissionType)
+
         ' A control designed hidden (the order picker's search box) is shown.
         Dim search As New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox
         search.ControlPermissions.DesignPermissionType = PermissionType.Hide

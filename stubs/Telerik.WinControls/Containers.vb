@@ -492,7 +492,7 @@ Namespace Telerik.WinControls.UI
             If page Is Nothing OrElse Pages.Contains(page) Then Exit Sub
             page.PageView = Me
             Pages.Add(page)
-            Dim header As New Button With {.Text = page.Text, .FlatStyle = FlatStyle.Flat, .TextAlign = ContentAlignment.MiddleLeft, .Height = 26, .TabStop = False}
+            Dim header As New Button With {.Text = page.Text, .UseMnemonic = False, .FlatStyle = FlatStyle.Flat, .TextAlign = ContentAlignment.MiddleLeft, .Height = 26, .TabStop = False}
             AddHandler header.Click, Sub(s, ev) SelectedPage = page
             _headers(page) = header
             Controls.Add(header)
@@ -757,8 +757,9 @@ Namespace Telerik.WinControls.UI
             End Get
             Set(value As String)
                 MyBase.Text = value
-                ' Html markup in captions is shown as plain text.
-                MenuItem.Text = System.Text.RegularExpressions.Regex.Replace(If(value, ""), "<[^>]+>", "")
+                ' Html markup in captions is shown as plain text. An '&' marks the shortcut letter after it;
+                ' before a space it is shown as itself ("Assets & Stock Cages", "Asset Codes & Failu&res").
+                MenuItem.Text = System.Text.RegularExpressions.Regex.Replace(If(value, ""), "<[^>]+>", "").Replace("& ", "&& ")
             End Set
         End Property
 

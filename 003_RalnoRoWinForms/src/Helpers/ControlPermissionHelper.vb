@@ -189,9 +189,10 @@ Public Class ControlPermissionHelper
 
   ''' <summary>
   ''' The design layer marks a display box: it locks a control only while nothing treats it as an
-  ''' input. A filter, a required control (its label's asterisk) and a control that the screen's
-  ''' state or dependency code takes (ResetState, State, Dependency) follow their other layers,
-  ''' which still lock or hide it. A control's hidden design names (Hidden, Deny ...) leave it
+  ''' input. A filter, a required control (its label's asterisk), a control that the screen's
+  ''' state or dependency code takes (ResetState, State, Dependency) and one whose changes the
+  ''' screen handles (TextChanged, ToggleStateChanged ...: Client Report Text's boxes) follow their
+  ''' other layers, which still lock or hide it. A control's hidden design names (Hidden, Deny ...) leave it
   ''' outside the design layer, shown; only grid columns and tabs are hidden by their design. A required grid column
   ''' designed read-only is an input column too (Stock Locations' name, Manufacturer Models' type and model).
   ''' </summary>
@@ -201,7 +202,20 @@ Public Class ControlPermissionHelper
     If column IsNot Nothing AndAlso column.IsRequired AndAlso _designPermissionType = PermissionType.ReadOnly Then Return False
     Dim baseControl = TryCast(control, RalnoRo.WinForms.Controls.Base.BaseControl)
     If baseControl Is Nothing Then Return True
-    Return Not baseControl.IsRequired AndAlso Not _isStateGoverned AndAlso _designPermissionType <> PermissionType.AccessDenied
+    Return Not baseControl.IsRequired AndAlso Not _isStateGoverned AndAlso Not IsChangeHandled(baseControl) AndAlso _designPermissionType <> PermissionType.AccessDenied
+  End Function
+
+  ''' <summary>True where a handler is attached to the control's change event (the event's backing field).</summary>
+  Private Shared Function IsChangeHandled(baseControl As RalnoRo.WinForms.Controls.Base.BaseControl) As Boolean
+    Dim type = baseControl.GetType()
+    Do Until type Is GetType(RalnoRo.WinForms.Controls.Base.BaseControl)
+      For Each eventName In {"TextChanged", "ToggleStateChanged", "SelectedValueChanged", "ValueChanged"}
+        Dim field = type.GetField(eventName & "Event", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+        If field IsNot Nothing AndAlso field.GetValue(baseControl) IsNot Nothing Then Return True
+      Next
+      type = type.BaseType
+    Loop
+    Return False
   End Function
 
   Public Sub ApplyPermissionType()

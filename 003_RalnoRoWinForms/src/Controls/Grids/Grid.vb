@@ -144,9 +144,9 @@ Namespace Controls.Grids
                 telerikColumn.HeaderText = If(kind = ColumnType.Button OrElse kind = ColumnType.DropDownButton, "", column.Caption)
                 telerikColumn.Width = If(column.Width, 100)
                 ' Columns without a caption (keys, flags) are not shown. Text columns (Text stands for
-                ' several kinds) take edits where their permission is full access.
+                ' several kinds) and date columns take edits where their permission is full access.
                 telerikColumn.IsVisible = Not column.IsHidden AndAlso (Not String.IsNullOrEmpty(column.Caption) OrElse column.Width.HasValue) AndAlso column.ColumnType <> ColumnType.ValueCell
-                telerikColumn.ReadOnly = column.IsReadOnly OrElse Not TypeOf telerikColumn Is GridViewCheckBoxColumn AndAlso Not TypeOf telerikColumn Is GridViewComboBoxColumn AndAlso column.ColumnType <> ColumnType.TextBox AndAlso column.ColumnType <> ColumnType.Numeric AndAlso column.ColumnType <> ColumnType.Integer AndAlso column.ColumnType <> ColumnType.Number AndAlso Not (column.ColumnType = ColumnType.Text AndAlso column.ControlPermissions.CurrentPermissionType = PermissionType.FullAccess)
+                telerikColumn.ReadOnly = column.IsReadOnly OrElse Not TypeOf telerikColumn Is GridViewCheckBoxColumn AndAlso Not TypeOf telerikColumn Is GridViewComboBoxColumn AndAlso column.ColumnType <> ColumnType.TextBox AndAlso column.ColumnType <> ColumnType.Numeric AndAlso column.ColumnType <> ColumnType.Integer AndAlso column.ColumnType <> ColumnType.Number AndAlso Not ((column.ColumnType = ColumnType.Text OrElse column.ColumnType = ColumnType.Date) AndAlso column.ControlPermissions.CurrentPermissionType = PermissionType.FullAccess)
                 If TypeOf telerikColumn Is ButtonGridColumn Then telerikColumn.ReadOnly = column.IsReadOnly
                 telerikColumn.PinPosition = column.PinnedPosition
                 telerikColumn.FormatString = column.FormatString

@@ -95,6 +95,10 @@ Namespace Client.Details
             PostcodeTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "PostcodeTextBox"}
             TownTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "TownTextBox_Label", .Caption = "Town:"}
             TownTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "TownTextBox"}
+            ' The address and key contact come from the main address (Edit Address) and the Contacts tab: display boxes.
+            For Each displayBox In {Address1TextBox, Address2TextBox, Address3TextBox, TownTextBox, CountyTextBox, PostcodeTextBox, KeyContactNameTextBox, KeyContactEmailTextBox, KeyContactPhoneTextBox}
+                displayBox.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly
+            Next
             AccountManagerUIDComboBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "AccountManagerUIDComboBox_Label", .Caption = "Account Manager:"}
             AccountManagerUIDComboBox = New RalnoRo.WinForms.Controls.ComboBoxes.ComboBox With {.Name = "AccountManagerUIDComboBox"}
             CreditDaysTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "CreditDaysTextBox_Label", .Caption = "Credit Days:"}

@@ -55,7 +55,7 @@ Public Class Fields
         ' The data controls get a design permission of Visible, in keeping with the read-only
         ' screen. The labels get only the security group.
         CompositeEventStatusNameTextBox.ControlPermissions.SecurityGroup = "Data Admin"
-        CompositeEventStatusNameTextBox.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.Visible
+        CompositeEventStatusNameTextBox.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly
         CompositeEventStatusNameTextBox_Label = New Label() With {.Caption = "Event Status:"}
         CompositeEventStatusNameTextBox_Label.ControlPermissions.SecurityGroup = "Data Admin"
         JobDisplayNameTextBox = New NonMaskedTextBox() With {.Name = "JobDisplayNameTextBox", .Height = 23}

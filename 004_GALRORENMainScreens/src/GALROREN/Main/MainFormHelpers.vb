@@ -226,7 +226,8 @@ Public Module MainFormHelpers
         Exit Sub
       End If
 
-      Dim psi As New ProcessStartInfo("explorer.exe", Chr(34) & folder & Chr(34)) With {
+      ' A trailing backslash is doubled, so it does not escape the closing quote (Template Files' Downloads\).
+      Dim psi As New ProcessStartInfo("explorer.exe", Chr(34) & folder & If(folder.EndsWith("\"), "\", "") & Chr(34)) With {
               .UseShellExecute = True
           }
       Dim p As New Process With {
