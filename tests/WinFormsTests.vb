@@ -141,8 +141,8 @@ Public Class WinFormsTests
         Assert.True(search.Visible)
         Assert.Equal(PermissionType.FullAccess, search.ControlPermissions.CurrentPermissionType)
 
-        ' A required grid column designed read-only (Stock Locations' name) takes input; a display column does not.
-        Dim requiredColumn As New RalnoRo.WinForms.Controls.Grids.GridColumn("Name", RalnoRo.WinForms.Controls.Grids.ColumnType.Text, "Name", Nothing, Telerik.WinControls.UI.PinnedColumnPosition.None, PermissionType.Read, False, False, True, True)
+        ' A required grid column, whatever its design (Stock Locations' name, Nominal Codes' code), takes input; a display column does not.
+        Dim requiredColumn As New RalnoRo.WinForms.Controls.Grids.GridColumn("Name", RalnoRo.WinForms.Controls.Grids.ColumnType.Text, "Name", Nothing, Telerik.WinControls.UI.PinnedColumnPosition.None, PermissionType.Hidden, False, False, True, True)
         Dim displayColumn As New RalnoRo.WinForms.Controls.Grids.GridColumn("Days", RalnoRo.WinForms.Controls.Grids.ColumnType.Text, "Days", Nothing, Telerik.WinControls.UI.PinnedColumnPosition.None, PermissionType.View)
         Assert.Equal(PermissionType.FullAccess, requiredColumn.ControlPermissions.CurrentPermissionType)
         Assert.Equal(PermissionType.ReadOnly, displayColumn.ControlPermissions.CurrentPermissionType)

@@ -4250,20 +4250,6 @@ $$;
 
 -- Silos/NominalCode
 CREATE TYPE dbo."usp_getnominalcode_row" AS ("isactive" boolean, "lastupdatedtext" text, "nominalcode" text, "nominalcodeid" integer, "nominalname" text, "nominalfullname" text);
-CREATE FUNCTION dbo."usp_getnominalcode"("isactive" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getnominalcode_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isactive",
-           t."lastupdatedtext",
-           t."nominalcode",
-           t."nominalcodeid",
-           t."nominalname",
-           t."nominalfullname"
-    FROM dbo."nominalcode" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-    ORDER BY t."nominalcodeid"
-$$;
-
--- Silos/NominalCode
 CREATE FUNCTION dbo."usp_savenominalcode"("isactive" boolean DEFAULT NULL, "nominalcode" text DEFAULT NULL, INOUT "nominalcodeid" integer DEFAULT NULL, "nominalname" text DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column

@@ -194,12 +194,12 @@ Public Class ControlPermissionHelper
   ''' screen handles (TextChanged, ToggleStateChanged ...: Client Report Text's boxes) follow their
   ''' other layers, which still lock or hide it. A control's hidden design names (Hidden, Deny ...) leave it
   ''' outside the design layer, shown; only grid columns and tabs are hidden by their design. A required grid column
-  ''' designed read-only is an input column too (Stock Locations' name, Manufacturer Models' type and model).
+  ''' is an input column too, whatever its design (Stock Locations' name, Manufacturer Models' type and model, Nominal Codes' code and name).
   ''' </summary>
   Private Function IsDesignApplied() As Boolean
     If control.IsFilter Then Return False
     Dim column = TryCast(control, RalnoRo.WinForms.Controls.Grids.GridColumn)
-    If column IsNot Nothing AndAlso column.IsRequired AndAlso _designPermissionType = PermissionType.ReadOnly Then Return False
+    If column IsNot Nothing AndAlso column.IsRequired Then Return False
     Dim baseControl = TryCast(control, RalnoRo.WinForms.Controls.Base.BaseControl)
     If baseControl Is Nothing Then Return True
     Return Not baseControl.IsRequired AndAlso Not _isStateGoverned AndAlso Not IsChangeHandled(baseControl) AndAlso _designPermissionType <> PermissionType.AccessDenied
