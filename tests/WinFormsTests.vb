@@ -109,6 +109,24 @@ Public Class WinFormsTests
         End Using
     End Sub
 
+    Private Class PlaceColumns
+        Public Shared ReadOnly Property StockLocationID As New RalnoRo.WinForms.Controls.Grids.GridColumn("StockLocationID", RalnoRo.WinForms.Controls.Grids.ColumnType.ComboBox, "Stock Location")
+    End Class
+
+    <Fact>
+    Public Sub GridDropDownTakesItsKeyAndNameFromItsChoicesByTheColumnsName()
+        ' A stocktake's warehouse places: the list's first columns are flags, its key and name come after.
+        Dim grid As New RalnoRo.WinForms.Controls.Grids.Grid("Grid", GetType(PlaceColumns))
+        grid.Initialise()
+        Dim choices As New DataTable
+        For Each name In {"isactive", "locationid", "stocklocationid", "stocklocationname"}
+            choices.Columns.Add(name)
+        Next
+        grid.SetComboData(PlaceColumns.StockLocationID, choices)
+        Dim column = CType(CType(grid.Controls(0), Telerik.WinControls.UI.RadGridView).Columns.Single(), Telerik.WinControls.UI.GridViewComboBoxColumn)
+        Assert.Equal({"stocklocationid", "stocklocationname"}, {column.ValueMember, column.DisplayMember})
+    End Sub
+
     <Fact>
     Public Sub EditorInputsDesignedLockedOrHiddenTakeInputWhileTheirStateLayerStillLocks()
         ' A required input designed read-only (Add Packet's Tracking Code) can be typed in.

@@ -247,11 +247,14 @@ Namespace Controls.Grids
             If column Is Nothing Then Exit Sub
             column.data = data
             column.DataSource = data
-            ' The column's own value and display members where it names them, else the first two data columns.
+            ' The column's own value and display members where it names them, else the data column of its own
+            ' name (the key) and the name beside it (STOCKLOCATIONID, STOCKLOCATIONNAME), else the first two data columns.
             Dim gridColumn = FindColumn(columnName)
             If data IsNot Nothing AndAlso data.Columns.Count >= 2 Then
-                column.ValueMember = If(gridColumn?.ValueMember, data.Columns(0).ColumnName)
-                column.DisplayMember = If(gridColumn?.DisplayMember, data.Columns(1).ColumnName)
+                Dim keyColumn = If(data.Columns(columnName), data.Columns(0))
+                Dim nameColumn = If(data.Columns(System.Text.RegularExpressions.Regex.Replace(keyColumn.ColumnName, "id$", "name", System.Text.RegularExpressions.RegexOptions.IgnoreCase)), data.Columns(1))
+                column.ValueMember = If(gridColumn?.ValueMember, keyColumn.ColumnName)
+                column.DisplayMember = If(gridColumn?.DisplayMember, If(nameColumn Is keyColumn, data.Columns(1), nameColumn).ColumnName)
             End If
             TelerikGrid.BuildColumns()
         End Sub
