@@ -109,6 +109,24 @@ Public Class WinFormsTests
         End Using
     End Sub
 
+    Private Class PlaceColumns
+        Public Shared ReadOnly Property StockLocationID As New RalnoRo.WinForms.Controls.Grids.GridColumn("StockLocationID", RalnoRo.WinForms.Controls.Grids.ColumnType.ComboBox, "Stock Location")
+    End Class
+
+    <Fact>
+    Public Sub GridDropDownTakesItsKeyAndNameFromItsChoicesByTheColumnsName()
+        ' A stocktake's warehouse places: the list's first columns are flags, its key and name come after.
+        Dim grid As New RalnoRo.WinForms.Controls.Grids.Grid("Grid", GetType(PlaceColumns))
+        grid.Initialise()
+        Dim choices As New DataTable
+        For Each name In {"isactive", "locationid", "stocklocationid", "stocklocationname"}
+            choices.Columns.Add(name)
+        Next
+        grid.SetComboData(PlaceColumns.StockLocationID, choices)
+        Dim column = CType(CType(grid.Controls(0), Telerik.WinControls.UI.RadGridView).Columns.Single(), Telerik.WinControls.UI.GridViewComboBoxColumn)
+        Assert.Equal({"stocklocationid", "stocklocationname"}, {column.ValueMember, column.DisplayMember})
+    End Sub
+
     <Fact>
     Public Sub EditorInputsDesignedLockedOrHiddenTakeInputWhileTheirStateLayerStillLocks()
         ' A required input designed read-only (Add Packet's Tracking Code) can be typed in.
@@ -125,6 +143,15 @@ Public Class WinFormsTests
         governed.ControlPermissions.StatePermissionType = PermissionType.NoAccess
         Assert.Equal(PermissionType.AccessDenied, governed.ControlPermissions.CurrentPermissionType)
 
+        ' A box designed read-only whose changes the screen handles (Client Report Text, ServiceItem's Active?) takes input; one nothing listens to stays a display box.
+        Dim handled As New RalnoRo.WinForms.Controls.CheckBoxes.CheckBox
+        Dim display As New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox
+        handled.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
+        display.ControlPermissions.DesignPermissionType = PermissionType.ReadOnly
+        AddHandler handled.ToggleStateChanged, Sub(s, e) Exit Sub
+        Assert.Equal(PermissionType.FullAccess, handled.ControlPermissions.CurrentPermissionType)
+        Assert.Equal(PermissionType.ReadOnly, display.ControlPermissions.CurrentPermissionType)
+
         ' A control designed hidden (the order picker's search box) is shown.
         Dim search As New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox
         search.ControlPermissions.DesignPermissionType = PermissionType.Hide
@@ -132,8 +159,8 @@ Public Class WinFormsTests
         Assert.True(search.Visible)
         Assert.Equal(PermissionType.FullAccess, search.ControlPermissions.CurrentPermissionType)
 
-        ' A required grid column designed read-only (Stock Locations' name) takes input; a display column does not.
-        Dim requiredColumn As New RalnoRo.WinForms.Controls.Grids.GridColumn("Name", RalnoRo.WinForms.Controls.Grids.ColumnType.Text, "Name", Nothing, Telerik.WinControls.UI.PinnedColumnPosition.None, PermissionType.Read, False, False, True, True)
+        ' A required grid column, whatever its design (Stock Locations' name, Nominal Codes' code), takes input; a display column does not.
+        Dim requiredColumn As New RalnoRo.WinForms.Controls.Grids.GridColumn("Name", RalnoRo.WinForms.Controls.Grids.ColumnType.Text, "Name", Nothing, Telerik.WinControls.UI.PinnedColumnPosition.None, PermissionType.Hidden, False, False, True, True)
         Dim displayColumn As New RalnoRo.WinForms.Controls.Grids.GridColumn("Days", RalnoRo.WinForms.Controls.Grids.ColumnType.Text, "Days", Nothing, Telerik.WinControls.UI.PinnedColumnPosition.None, PermissionType.View)
         Assert.Equal(PermissionType.FullAccess, requiredColumn.ControlPermissions.CurrentPermissionType)
         Assert.Equal(PermissionType.ReadOnly, displayColumn.ControlPermissions.CurrentPermissionType)

@@ -4005,20 +4005,6 @@ $$;
 
 -- Silos/NominalCode
 CREATE TYPE dbo."usp_getnominalcode_row" AS ("isactive" boolean, "lastupdatedtext" text, "nominalcode" text, "nominalcodeid" integer, "nominalname" text, "nominalfullname" text);
-CREATE FUNCTION dbo."usp_getnominalcode"("isactive" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getnominalcode_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isactive",
-           t."lastupdatedtext",
-           t."nominalcode",
-           t."nominalcodeid",
-           t."nominalname",
-           t."nominalfullname"
-    FROM dbo."nominalcode" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-    ORDER BY t."nominalcodeid"
-$$;
-
--- Silos/NominalCode
 CREATE FUNCTION dbo."usp_savenominalcode"("isactive" boolean DEFAULT NULL, "nominalcode" text DEFAULT NULL, INOUT "nominalcodeid" integer DEFAULT NULL, "nominalname" text DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -5560,75 +5546,6 @@ $$;
 
 -- Silos/ServiceContract
 CREATE TYPE dbo."usp_getservicecontract_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "isactive" boolean, "notes" text, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "serviceitemcount" integer, "servicecontractfullname" text, "clientname" text, "istriagerefurbishment" boolean, "ismoduleserialnoreq" boolean, "hasmoduleserialno" boolean, "isconfirmed" boolean, "confirmedtext" text, "servicecontractstatusname" text, "trafficlightid" integer, "ispending" boolean, "salesorderlinecount" integer, "hassalesorderline" boolean, "isdefault" boolean, "isdisposal" boolean, "isautodestructionapprovedoncheckin" boolean, "storeafterdays" integer, "ismanufacturerserialnoreq" boolean, "servicecontractref" text, "isassetmodelreq" boolean, "hasprocessedassetserviceitem" boolean, "hasservicecontractassignment" boolean, "ischeckinphotoreq" boolean, "isassettypecheckinphotoreq" boolean, "isbadgeclientreq" boolean, "islabelclientreq" boolean, "isquarantine" boolean, "isstorage" boolean, "hasservicecontractitemimport" boolean, "servicecontractitemimport_invalidcount" integer, "servicecontractitemimport_validcount" integer, "hasinvalidimport" boolean, "hasnoservicecontractitemimport" boolean, "hasvalidimport" boolean, "servicecontractfilecount" integer, "hasservicecontractitemimport_remove" boolean, "servicecontractassignmentcount" integer, "ismanufacturerreq" boolean, "ismanufactureyearreq" boolean, "hasservicecontractitem" boolean, "servicecontractitemactivecount" integer, "servicecontractmodelcount" integer, "servicecontractmodelgroupcount" integer, "isallassetmodel" boolean, "isdestructionapprovalduringprocessing" boolean, "isrepatriation" boolean, "isautodestructionapprovedonrepatallownerexpired" boolean, "iscannibaliseparts" boolean, "isinservicetesting" boolean, "issimrecoveryatdestruction" boolean, "isrhd" boolean, "hassim" boolean, "isusecase4" boolean, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getservicecontract"("servicecontractid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontract_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           t."isactive",
-           t."notes",
-           t."servicecontractid",
-           t."servicecontractname",
-           t."servicetypeid",
-           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
-           (SELECT count(*)::int FROM dbo."serviceitem" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."servicecontractfullname",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."istriagerefurbishment",
-           t."ismoduleserialnoreq",
-           t."hasmoduleserialno",
-           t."isconfirmed",
-           t."confirmedtext",
-           t."servicecontractstatusname",
-           t."trafficlightid",
-           t."ispending",
-           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."hassalesorderline",
-           t."isdefault",
-           t."isdisposal",
-           t."isautodestructionapprovedoncheckin",
-           t."storeafterdays",
-           t."ismanufacturerserialnoreq",
-           t."servicecontractref",
-           t."isassetmodelreq",
-           t."hasprocessedassetserviceitem",
-           t."hasservicecontractassignment",
-           t."ischeckinphotoreq",
-           t."isassettypecheckinphotoreq",
-           t."isbadgeclientreq",
-           t."islabelclientreq",
-           t."isquarantine",
-           t."isstorage",
-           t."hasservicecontractitemimport",
-           t."servicecontractitemimport_invalidcount",
-           t."servicecontractitemimport_validcount",
-           t."hasinvalidimport",
-           t."hasnoservicecontractitemimport",
-           t."hasvalidimport",
-           (SELECT count(*)::int FROM dbo."servicecontractfile" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."hasservicecontractitemimport_remove",
-           (SELECT count(*)::int FROM dbo."servicecontractassignment" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."ismanufacturerreq",
-           t."ismanufactureyearreq",
-           t."hasservicecontractitem",
-           t."servicecontractitemactivecount",
-           (SELECT count(*)::int FROM dbo."servicecontractmodel" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."servicecontractmodelgroupcount",
-           t."isallassetmodel",
-           t."isdestructionapprovalduringprocessing",
-           t."isrepatriation",
-           t."isautodestructionapprovedonrepatallownerexpired",
-           t."iscannibaliseparts",
-           t."isinservicetesting",
-           t."issimrecoveryatdestruction",
-           t."isrhd",
-           t."hassim",
-           t."isusecase4",
-           t."isgasregulator"
-    FROM dbo."servicecontract" t
-    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
-    ORDER BY t."servicecontractid"
-$$;
 
 -- Silos/ServiceContract
 CREATE FUNCTION dbo."usp_deleteservicecontract"("servicecontractid" integer DEFAULT NULL)

@@ -144,9 +144,9 @@ Namespace Controls.Grids
                 telerikColumn.HeaderText = If(kind = ColumnType.Button OrElse kind = ColumnType.DropDownButton, "", column.Caption)
                 telerikColumn.Width = If(column.Width, 100)
                 ' Columns without a caption (keys, flags) are not shown. Text columns (Text stands for
-                ' several kinds) take edits where their permission is full access.
+                ' several kinds) and date columns take edits where their permission is full access.
                 telerikColumn.IsVisible = Not column.IsHidden AndAlso (Not String.IsNullOrEmpty(column.Caption) OrElse column.Width.HasValue) AndAlso column.ColumnType <> ColumnType.ValueCell
-                telerikColumn.ReadOnly = column.IsReadOnly OrElse Not TypeOf telerikColumn Is GridViewCheckBoxColumn AndAlso Not TypeOf telerikColumn Is GridViewComboBoxColumn AndAlso column.ColumnType <> ColumnType.TextBox AndAlso column.ColumnType <> ColumnType.Numeric AndAlso column.ColumnType <> ColumnType.Integer AndAlso column.ColumnType <> ColumnType.Number AndAlso Not (column.ColumnType = ColumnType.Text AndAlso column.ControlPermissions.CurrentPermissionType = PermissionType.FullAccess)
+                telerikColumn.ReadOnly = column.IsReadOnly OrElse Not TypeOf telerikColumn Is GridViewCheckBoxColumn AndAlso Not TypeOf telerikColumn Is GridViewComboBoxColumn AndAlso column.ColumnType <> ColumnType.TextBox AndAlso column.ColumnType <> ColumnType.Numeric AndAlso column.ColumnType <> ColumnType.Integer AndAlso column.ColumnType <> ColumnType.Number AndAlso Not ((column.ColumnType = ColumnType.Text OrElse column.ColumnType = ColumnType.Date) AndAlso column.ControlPermissions.CurrentPermissionType = PermissionType.FullAccess)
                 If TypeOf telerikColumn Is ButtonGridColumn Then telerikColumn.ReadOnly = column.IsReadOnly
                 telerikColumn.PinPosition = column.PinnedPosition
                 telerikColumn.FormatString = column.FormatString
@@ -247,11 +247,14 @@ Namespace Controls.Grids
             If column Is Nothing Then Exit Sub
             column.data = data
             column.DataSource = data
-            ' The column's own value and display members where it names them, else the first two data columns.
+            ' The column's own value and display members where it names them, else the data column of its own
+            ' name (the key) and the name beside it (STOCKLOCATIONID, STOCKLOCATIONNAME), else the first two data columns.
             Dim gridColumn = FindColumn(columnName)
             If data IsNot Nothing AndAlso data.Columns.Count >= 2 Then
-                column.ValueMember = If(gridColumn?.ValueMember, data.Columns(0).ColumnName)
-                column.DisplayMember = If(gridColumn?.DisplayMember, data.Columns(1).ColumnName)
+                Dim keyColumn = If(data.Columns(columnName), data.Columns(0))
+                Dim nameColumn = If(data.Columns(System.Text.RegularExpressions.Regex.Replace(keyColumn.ColumnName, "id$", "name", System.Text.RegularExpressions.RegexOptions.IgnoreCase)), data.Columns(1))
+                column.ValueMember = If(gridColumn?.ValueMember, keyColumn.ColumnName)
+                column.DisplayMember = If(gridColumn?.DisplayMember, If(nameColumn Is keyColumn, data.Columns(1), nameColumn).ColumnName)
             End If
             TelerikGrid.BuildColumns()
         End Sub
