@@ -145,10 +145,18 @@ Namespace Telerik.WinControls.UI
             ' A choice picked in a drop-down cell is the cell's value at once (its text turned back into
             ' the choice's value by ChoiceComboBoxCell).
             AddHandler GridControl.EditingControlShowing, Sub(s, e)
+                                                              Dim box = TryCast(e.Control, TextBox)
+                                                              If box IsNot Nothing Then
+                                                                  RemoveHandler box.TextChanged, AddressOf TextTyped
+                                                                  AddHandler box.TextChanged, AddressOf TextTyped
+                                                              End If
                                                               Dim combo = TryCast(e.Control, ComboBox)
                                                               If combo Is Nothing Then Exit Sub
                                                               RemoveHandler combo.SelectionChangeCommitted, AddressOf ComboChoiceCommitted
                                                               AddHandler combo.SelectionChangeCommitted, AddressOf ComboChoiceCommitted
+                                                              ' It opens on the cell's own choice (Mono's editor opens on the first one).
+                                                              Dim value = GridControl.CurrentCell.Value
+                                                              If value Is Nothing OrElse value Is DBNull.Value Then combo.SelectedIndex = -1 Else combo.SelectedValue = value
                                                           End Sub
             ' A combo cell shows its choice's display member (Mono's combo cell shows the raw value).
             AddHandler GridControl.CellFormatting, Sub(s, e)
@@ -202,6 +210,21 @@ Namespace Telerik.WinControls.UI
 
         ''' <summary>Builds the shown columns from Columns.</summary>
         Private Sub ComboChoiceCommitted(sender As Object, e As EventArgs)
+            GridControl.NotifyCurrentCellDirty(True)
+            GridControl.CommitEdit(DataGridViewDataErrorContexts.Commit)
+        End Sub
+
+        ''' <summary>
+        ''' Text typed into a text cell is its value at once, as a ticked box is, so the change is seen
+        ''' (Save enabled) while the cell is still being edited. Cells of other types (numbers, dates) take
+        ''' their value when left, a half-typed one not being a value yet.
+        ''' </summary>
+        Private Sub TextTyped(sender As Object, e As EventArgs)
+            Dim cell = GridControl.CurrentCell
+            If cell Is Nothing OrElse Not GridControl.IsCurrentCellInEditMode OrElse GridControl.EditingControl IsNot sender Then Exit Sub
+            Dim row = GetDataRow(cell.RowIndex)
+            Dim name = cell.OwningColumn.DataPropertyName
+            If row Is Nothing OrElse Not row.Table.Columns.Contains(name) OrElse row.Table.Columns(name).DataType IsNot GetType(String) Then Exit Sub
             GridControl.NotifyCurrentCellDirty(True)
             GridControl.CommitEdit(DataGridViewDataErrorContexts.Commit)
         End Sub

@@ -153,18 +153,22 @@ Namespace Controls.Grids
                 telerikColumn.PinPosition = column.PinnedPosition
                 telerikColumn.FormatString = column.FormatString
                 telerikColumn.TextAlignment = column.TextAlignment
+                ' A text column shown without a caption is the row's error mark (a click shows its message), not an input.
+                If String.IsNullOrEmpty(column.Caption) AndAlso TypeOf telerikColumn Is GridViewTextBoxColumn Then telerikColumn.ReadOnly = True
                 TelerikGrid.Columns.Add(telerikColumn)
             Next
             TelerikGrid.BuildColumns()
         End Sub
 
-        ''' <summary>Shows the rows of the data; the row with the key value is selected again.</summary>
+        ''' <summary>
+        ''' Shows the rows of the data; the row with the key value is selected again. IsDirty stays as the
+        ''' DataBinders set it (dirty where they put back rows that failed to save).
+        ''' </summary>
         Public Sub RefreshGrid(data As DataTable, Optional keyValue As Object = Nothing)
             If Not IsInitialised Then Initialise()
             Dim previousKey = If(keyValue, CurrentRow?.Value(If(KeyColumnName, "")))
             Me.Data = data
             TelerikGrid.DataSource = data
-            IsDirty = False
             If previousKey IsNot Nothing AndAlso KeyColumnName IsNot Nothing Then SelectRow(previousKey)
         End Sub
 
@@ -201,6 +205,10 @@ Namespace Controls.Grids
             Dim row = CurrentRow?.DataRow
             If row Is Nothing Then Exit Sub
             Dim current = CurrentRow
+            ' The cursor moves to the row above (else below) first: the grid must not move it onto the
+            ' blank row, which would start another new row while it drops the deleted one.
+            Dim other = If(current.RowIndex > 0, current.RowIndex - 1, current.RowIndex + 1)
+            If TelerikGrid.GetDataRow(other) Is Nothing Then TelerikGrid.GridControl.CurrentCell = Nothing Else TelerikGrid.CurrentRowIndex = other
             row.Delete()
             IsDirty = True
             RaiseEvent GridChanged(Me, current)
@@ -258,11 +266,22 @@ Namespace Controls.Grids
             TelerikGrid.BuildColumns()
         End Sub
 
-        ''' <summary>Gives every combo column the same choices again.</summary>
+        ''' <summary>
+        ''' Gives the drop-down being opened (the screens call it as a combo cell's editor starts) these
+        ''' choices; its column keeps its own, by which every row shows its value.
+        ''' </summary>
         Public Sub RebindCombo(data As DataTable)
-            For Each column In TelerikGrid.Columns.OfType(Of ComboBoxGridColumn)().ToList()
-                SetComboData(column.Name, data)
-            Next
+            Dim editor = TryCast(TelerikGrid.GridControl.EditingControl, System.Windows.Forms.ComboBox)
+            Dim column = TryCast(TelerikGrid.GridControl.CurrentCell?.OwningColumn, DataGridViewComboBoxColumn)
+            If editor Is Nothing OrElse column Is Nothing Then Exit Sub
+            Dim value = TelerikGrid.GridControl.CurrentCell.Value
+            editor.DataSource = Nothing
+            editor.Items.Clear()
+            editor.DisplayMember = column.DisplayMember
+            editor.ValueMember = column.ValueMember
+            editor.DataSource = data
+            editor.SelectedIndex = -1
+            If value IsNot Nothing AndAlso value IsNot DBNull.Value Then editor.SelectedValue = value
         End Sub
 
         ''' <summary>

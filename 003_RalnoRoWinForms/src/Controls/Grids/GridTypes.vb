@@ -357,13 +357,10 @@ Namespace Controls.Grids
             End Set
         End Property
 
-        ''' <summary>The value the row had when loaded (before edits), for validation.</summary>
+        ''' <summary>The value to validate: the row's value as edited, an empty text counting as none.</summary>
         Public Function ValidationValue(columnName As String) As Object
-            Dim row = DataRow
-            If row Is Nothing OrElse Not row.Table.Columns.Contains(columnName) Then Return Nothing
-            If row.RowState = DataRowState.Added OrElse row.RowState = DataRowState.Detached OrElse Not row.HasVersion(DataRowVersion.Original) Then Return Value(columnName)
-            Dim v = row(columnName, DataRowVersion.Original)
-            Return If(v Is DBNull.Value, Nothing, v)
+            Dim v = Value(columnName)
+            Return If(TypeOf v Is String AndAlso CStr(v) = "", Nothing, v)
         End Function
 
         Public ReadOnly Property IsNewRow As Boolean
