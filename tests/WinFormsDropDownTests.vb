@@ -52,4 +52,101 @@ Public Class WinFormsDropDownTests
         End Using
     End Sub
 
+    Private Class ListColumns
+        Public Shared Property ID As New GridColumn("ID", ColumnType.ValueCell)
+        Public Shared Property ErrorMark As New GridColumn("COLUMN_ERRORBUTTON", ColumnType.Text, Nothing, 21)
+        Public Shared Property Name As New GridColumn("NAME", ColumnType.Text, "Name")
+        Public Shared Property TypeID As New GridColumn("TYPEID", ColumnType.ComboBox, "Type")
+        Public Shared Property ModelID As New GridColumn("MODELID", ColumnType.ComboBox, "Model")
+        Public Shared Property IsActive As New GridColumn("ISACTIVE", ColumnType.CheckBox, "Active?")
+    End Class
+
+    ''' <summary>A maintenance list's grid (Hauliers, Manufacturer Models) on a form, loaded as its DataBinder does.</summary>
+    Private Shared Function ListGrid(form As Form, ParamArray rows As Object()()) As Grid
+        Dim grid As New Grid("Grid", GetType(ListColumns), "ID", isInsertable:=True)
+        form.Controls.Add(grid)
+        form.Show()
+        grid.Initialise()
+        grid.SetComboData("TYPEID", Choices("TYPEID", {1, "Gas"}, {2, "Electricity"}))
+        grid.SetComboData("MODELID", Choices("MODELID", {11, "Gas A"}, {12, "Gas B"}, {21, "Elec A"}))
+        grid.RefreshGrid(Choices("ID", rows))
+        grid.ApplyPermissionType()
+        Return grid
+    End Function
+
+    Private Shared Function Choices(key As String, ParamArray rows As Object()()) As DataTable
+        Dim table As New DataTable
+        If key = "ID" Then
+            For Each name In {"ID", "NAME", "TYPEID", "MODELID", "ISACTIVE"}
+                table.Columns.Add(name, If(name = "NAME", GetType(String), If(name = "ISACTIVE", GetType(Boolean), GetType(Integer))))
+            Next
+        Else
+            table.Columns.Add(key, GetType(Integer))
+            table.Columns.Add(key & "NAME", GetType(String))
+        End If
+        For Each row In rows
+            table.Rows.Add(row)
+        Next
+        Return table
+    End Function
+
+    <Fact>
+    Public Sub GridEditsCountAsTheyAreMadeAndAHalfTypedNewRowIsDroppedCleanly()
+        Using form As New Form
+            Dim grid = ListGrid(form, {1, "Fast Freight", 2, 21, False})
+            Dim native = grid.Controls.OfType(Of RadGridView)().Single().GridControl
+            Dim changes = 0
+            AddHandler grid.GridChanged, Sub(s, r) changes += 1
+
+            ' Typed text counts at once (Save enabled on one click); a cleared required cell is no value.
+            native.CurrentCell = native.Rows(0).Cells("NAME")
+            native.EditingControl.Text = ""
+            Assert.True(grid.IsDirty)
+            Assert.Null(grid.CurrentRow.ValidationValue("NAME"))
+            ' A ticked box counts at once; the error mark takes no typing.
+            native.CurrentCell = native.Rows(0).Cells("ISACTIVE")
+            GetType(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(native, {New DataGridViewCellEventArgs(native.CurrentCell.ColumnIndex, 0)})
+            Assert.Equal(True, grid.Data.Rows(0)("ISACTIVE"))
+            Assert.Equal(2, changes)
+            Assert.True(native.Columns("COLUMN_ERRORBUTTON").ReadOnly)
+
+            ' A new row half typed, then dropped as the lists' Grid_Leave does, and the rows reloaded by Cancel.
+            native.CurrentCell = native.Rows(1).Cells("NAME")
+            native.EditingControl.Text = "Half"
+            Assert.True(grid.CurrentRow.IsNewRow)
+            grid.DeleteCurrentRow()
+            Assert.Equal(0, grid.CurrentRow.RowIndex)
+            Assert.Equal(1, grid.Data.Rows.Count)
+            grid.RefreshGrid(Choices("ID", {1, "Fast Freight", 2, 21, False}, {2, "Slow Freight", 1, 11, True}))
+            Assert.Equal(3, native.Rows.Count)
+            ' Rows put back after a refused save keep the grid dirty, so Cancel reloads it.
+            Assert.True(grid.IsDirty)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RowDropDownOffersTheChoicesItsScreenGivesWhileOtherCellsKeepTheirs()
+        Using form As New Form
+            Dim grid = ListGrid(form, {1, "Maker", 2, 21, False}, {2, "Maker", 1, 11, False})
+            Dim native = grid.Controls.OfType(Of RadGridView)().Single().GridControl
+            ' Manufacturer Models: the model drop-down lists the row's asset type's models.
+            AddHandler grid.CellEditorInitialised, Sub(s, column, row)
+                                                       If column.ColumnName = "MODELID" Then grid.RebindCombo(Choices("MODELID", {11, "Gas A"}, {12, "Gas B"}))
+                                                   End Sub
+            native.CurrentCell = native.Rows(1).Cells("MODELID")
+            Dim editor = CType(native.EditingControl, ComboBox)
+            Assert.Equal({"Gas A", "Gas B"}, editor.Items.Cast(Of Object).Select(Function(i) editor.GetItemText(i)))
+            Assert.Equal("Gas A", editor.Text)
+            Assert.Equal({"Electricity", "Gas"}, {native.Rows(0).Cells("TYPEID").FormattedValue, native.Rows(1).Cells("TYPEID").FormattedValue})
+            Assert.Equal("Elec A", native.Rows(0).Cells("MODELID").FormattedValue)
+
+            ' A drop-down opens on its cell's choice: leaving it changes nothing.
+            native.CurrentCell = native.Rows(0).Cells("TYPEID")
+            Assert.Equal("Electricity", native.EditingControl.Text)
+            native.CurrentCell = native.Rows(0).Cells("NAME")
+            Assert.Equal(2, grid.Data.Rows(0)("TYPEID"))
+            Assert.False(grid.IsDirty)
+        End Using
+    End Sub
+
 End Class

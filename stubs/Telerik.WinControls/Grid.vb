@@ -174,6 +174,8 @@ Namespace Telerik.WinControls.UI
                                                          If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso TypeOf GridControl.Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then
                                                              RaiseEvent CommandCellClick(Me, New GridViewCellEventArgs(e.RowIndex, GridControl.Columns(e.ColumnIndex).Name))
                                                          End If
+                                                         ' Mono's check box cell toggles without raising CurrentCellDirtyStateChanged: the tick commits here.
+                                                         If TypeOf GridControl.CurrentCell Is DataGridViewCheckBoxCell AndAlso GridControl.IsCurrentCellInEditMode Then GridControl.CommitEdit(DataGridViewDataErrorContexts.Commit)
                                                      End Sub
             AddHandler GridControl.CellDoubleClick, Sub(s, e) If e.RowIndex >= 0 Then RaiseEvent CellDoubleClick(Me, New GridViewCellEventArgs(e.RowIndex, If(e.ColumnIndex >= 0, GridControl.Columns(e.ColumnIndex).Name, Nothing)))
             AddHandler GridControl.CellClick, Sub(s, e) If e.RowIndex >= 0 Then RaiseEvent CellClick(Me, New GridViewCellEventArgs(e.RowIndex, If(e.ColumnIndex >= 0, GridControl.Columns(e.ColumnIndex).Name, Nothing)))
@@ -225,7 +227,6 @@ Namespace Telerik.WinControls.UI
             Dim row = GetDataRow(cell.RowIndex)
             Dim name = cell.OwningColumn.DataPropertyName
             If row Is Nothing OrElse Not row.Table.Columns.Contains(name) OrElse row.Table.Columns(name).DataType IsNot GetType(String) Then Exit Sub
-            GridControl.NotifyCurrentCellDirty(True)
             GridControl.CommitEdit(DataGridViewDataErrorContexts.Commit)
         End Sub
 
