@@ -3858,20 +3858,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ManufacturerModel
-CREATE TYPE dbo."usp_getmanufacturermodel_row" AS ("assetmodelid" integer, "manufacturerid" integer, "manufacturermodelid" integer, "assettypeid" integer);
-CREATE FUNCTION dbo."usp_getmanufacturermodel"("assetmodelid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getmanufacturermodel_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."manufacturerid",
-           t."manufacturermodelid",
-           t."assettypeid"
-    FROM dbo."manufacturermodel" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR t."manufacturerid" = $2)
-    ORDER BY t."manufacturermodelid"
-$$;
-
--- Silos/ManufacturerModel
 CREATE FUNCTION dbo."usp_savemanufacturermodel"("assetmodelid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, INOUT "manufacturermodelid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column

@@ -384,7 +384,7 @@ Namespace Base
                             configuration.AbortErrorMessage = Nothing
                             configuration.AbortException = Nothing
 
-                            configuration.Initialise(spawnParameters)
+                            InitialiseAgain(configuration, spawnParameters)
                             configuration.LastOpened = Now
 
                             ScreenDock.IgnoreChangedEvent = False
@@ -410,7 +410,7 @@ Namespace Base
 
                             ' Each time a screen is reopened from the reusable screen list it is
                             ' re-initialized with the spawn parameters to set the initial values
-                            configuration.Initialise(spawnParameters)
+                            InitialiseAgain(configuration, spawnParameters)
                             configuration.LastOpened = Now
 
                             ScreenDock.IgnoreChangedEvent = False
@@ -503,6 +503,20 @@ Namespace Base
                 If configuration IsNot Nothing AndAlso Not configuration.IsAbortAndClose Then
                     configuration.PostShowScreen()
                 End If
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' Initialises a reused screen as a new one is: a new screen's tabs have no windows yet, so its tab
+        ''' selection raises no TabChanged; a reused screen's would refresh it before ShowScreen resets it.
+        ''' </summary>
+        Private Shared Sub InitialiseAgain(configuration As Configuration, spawnParameters As ISpawnParameters)
+            Dim isSuppressed = WFSV.IsSuppressEvents
+            WFSV.IsSuppressEvents = True
+            Try
+                configuration.Initialise(spawnParameters)
+            Finally
+                WFSV.IsSuppressEvents = isSuppressed
             End Try
         End Sub
 
