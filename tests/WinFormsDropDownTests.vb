@@ -84,9 +84,7 @@ Public Class WinFormsDropDownTests
             table.Columns.Add(key, GetType(Integer))
             table.Columns.Add(key & "NAME", GetType(String))
         End If
-        For Each row In rows
-            table.Rows.Add(row)
-        Next
+        Array.ForEach(rows, Sub(row) table.Rows.Add(row))
         Return table
     End Function
 
