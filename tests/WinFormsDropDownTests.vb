@@ -115,9 +115,12 @@ Public Class WinFormsDropDownTests
             grid.DeleteCurrentRow()
             Assert.Equal(0, grid.CurrentRow.RowIndex)
             Assert.Equal(1, grid.Data.Rows.Count)
-            grid.RefreshGrid(Choices("ID", {1, "Fast Freight", 2, 21, False}, {2, "Slow Freight", 1, 11, True}))
+            ' A row put back after a refused save keeps the grid dirty, so Cancel reloads it.
+            Dim reloaded = Choices("ID", {1, "Fast Freight", 2, 21, False}, {Nothing, "Slow Freight", 1, 11, True})
+            reloaded.Columns.Add("COLUMN_ERRORFLAG", GetType(Boolean))
+            reloaded.Rows(1)("COLUMN_ERRORFLAG") = True
+            grid.RefreshGrid(reloaded)
             Assert.Equal(3, native.Rows.Count)
-            ' Rows put back after a refused save keep the grid dirty, so Cancel reloads it.
             Assert.True(grid.IsDirty)
         End Using
     End Sub

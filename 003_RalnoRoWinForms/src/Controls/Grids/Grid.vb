@@ -161,14 +161,16 @@ Namespace Controls.Grids
         End Sub
 
         ''' <summary>
-        ''' Shows the rows of the data; the row with the key value is selected again. IsDirty stays as the
-        ''' DataBinders set it (dirty where they put back rows that failed to save).
+        ''' Shows the rows of the data; the row with the key value is selected again. Rows put back after a
+        ''' failed save (their error flag set) keep the grid dirty, as their DataBinders mark it: Save retries
+        ''' them and Cancel reloads the grid.
         ''' </summary>
         Public Sub RefreshGrid(data As DataTable, Optional keyValue As Object = Nothing)
             If Not IsInitialised Then Initialise()
             Dim previousKey = If(keyValue, CurrentRow?.Value(If(KeyColumnName, "")))
             Me.Data = data
             TelerikGrid.DataSource = data
+            IsDirty = data IsNot Nothing AndAlso data.Columns.Contains("COLUMN_ERRORFLAG") AndAlso data.Rows.Cast(Of DataRow)().Any(Function(r) r.RowState <> DataRowState.Deleted AndAlso Object.Equals(r("COLUMN_ERRORFLAG"), True))
             If previousKey IsNot Nothing AndAlso KeyColumnName IsNot Nothing Then SelectRow(previousKey)
         End Sub
 
