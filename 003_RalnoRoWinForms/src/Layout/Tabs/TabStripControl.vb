@@ -63,10 +63,12 @@ Namespace Layout.Tabs
             t.Window.Controls.Clear()
             panel.Dock = DockStyle.Fill
             t.Window.Controls.Add(panel)
-            If t.IsVisible Then ShowTab(t)
+            If t.IsVisible Then ShowTab(t, False)
         End Sub
 
-        Friend Sub ShowTab(t As Tab)
+        ''' <summary>Shows a tab's window again. A tab shown where no tab was (all were hidden) is the tab now
+        ''' selected: unless told not to, its TabChanged loads it, as selecting it would.</summary>
+        Friend Sub ShowTab(t As Tab, Optional isRaiseTabChanged As Boolean = True)
             If t.Window Is Nothing OrElse TabDock.DockWindows(t.Window.Name) IsNot Nothing Then Exit Sub
             ' The window goes back in the tabs' order among the windows shown.
             Dim selected = TabDock.ActiveWindow
@@ -85,6 +87,7 @@ Namespace Layout.Tabs
             Finally
                 _isSelecting = False
             End Try
+            If isRaiseTabChanged AndAlso selected Is Nothing AndAlso TabDock.ActiveWindow Is t.Window AndAlso Not Settings.WFSV.IsSuppressEvents Then RaiseEvent TabChanged(Me, EventArgs.Empty)
         End Sub
 
         Friend Sub HideTab(t As Tab)
