@@ -196,4 +196,37 @@ Public Class WinFormsTests
         Assert.Equal("You do not have permission", configuration.UserAbortErrorMessage)
     End Sub
 
+    ''' <summary>
+    ''' A tab the strip shows in place of another while a screen refreshes (the default tab chosen without
+    ''' TabChanged, or a tab shown again after all were hidden) loads when the refresh ends: ResumeDrawing raises
+    ''' TabChanged once, and a refresh that changed no tab raises none.
+    ''' </summary>
+    <Fact>
+    Public Sub TabShownDuringARefreshLoadsWhenTheRefreshEnds()
+        Dim valid As New Tab With {.Name = "Valid"}, invalid As New Tab With {.Name = "Invalid"}
+        Dim strip As New TabStrip(New List(Of Tab)({valid, invalid}), "Valid")
+        strip.AddTabToTabDock("Valid", New System.Windows.Forms.Panel)
+        strip.AddTabToTabDock("Invalid", New System.Windows.Forms.Panel)
+        strip.SelectTab("Invalid")
+        Dim changes = 0
+        AddHandler strip.TabChanged, Sub(s, e) changes += 1
+
+        strip.SelectDefaultTab(False)
+        Assert.Equal(0, changes)
+        strip.ResumeDrawing()
+        strip.ResumeDrawing()
+        Assert.Equal(1, changes)
+
+        For Each t In {valid, invalid}
+            t.ControlPermissions.StatePermissionType = PermissionType.Hidden
+            t.ControlPermissions.ApplyPermissionType()
+        Next
+        changes = 0
+        valid.ControlPermissions.ResetState()
+        valid.ControlPermissions.ApplyPermissionType()
+        Assert.Equal(0, changes)
+        strip.ResumeDrawing()
+        Assert.Equal((1, "Valid"), (changes, strip.SelectedTab))
+    End Sub
+
 End Class

@@ -12,6 +12,7 @@ Namespace Layout.Tabs
         Private ReadOnly _tabs As List(Of Tab)
         Private ReadOnly _defaultTabName As String
         Private _isSelecting As Boolean
+        Private _isLoadPending As Boolean
 
         Public Event TabChanged(ByVal sender As Object, ByVal e As EventArgs)
 
@@ -67,8 +68,8 @@ Namespace Layout.Tabs
         End Sub
 
         ''' <summary>Shows a tab's window again. A tab shown where no tab was (all were hidden) is the tab now
-        ''' selected: unless told not to, its TabChanged loads it, as selecting it would.</summary>
-        Friend Sub ShowTab(t As Tab, Optional isRaiseTabChanged As Boolean = True)
+        ''' selected: unless told not to (a new strip), it is loaded as SelectTab loads one.</summary>
+        Friend Sub ShowTab(t As Tab, Optional isLoad As Boolean = True)
             If t.Window Is Nothing OrElse TabDock.DockWindows(t.Window.Name) IsNot Nothing Then Exit Sub
             ' The window goes back in the tabs' order among the windows shown.
             Dim selected = TabDock.ActiveWindow
@@ -87,7 +88,7 @@ Namespace Layout.Tabs
             Finally
                 _isSelecting = False
             End Try
-            If isRaiseTabChanged AndAlso selected Is Nothing AndAlso TabDock.ActiveWindow Is t.Window AndAlso Not Settings.WFSV.IsSuppressEvents Then RaiseEvent TabChanged(Me, EventArgs.Empty)
+            If isLoad AndAlso selected Is Nothing AndAlso TabDock.ActiveWindow Is t.Window Then _isLoadPending = True
         End Sub
 
         Friend Sub HideTab(t As Tab)
@@ -102,8 +103,8 @@ Namespace Layout.Tabs
             If t.Window IsNot Nothing Then t.Window.Text = caption
         End Sub
 
-        ''' <summary>Selects the default tab, or the first tab shown when it is hidden; unless told not to, its
-        ''' TabChanged loads the tab now shown (selecting the tab already shown raises nothing).</summary>
+        ''' <summary>Selects the default tab, or the first tab shown when it is hidden; its TabChanged loads the tab
+        ''' now shown, at once or, told not to, at ResumeDrawing (selecting the tab already shown raises nothing).</summary>
         Public Sub SelectDefaultTab(Optional isRaiseTabChanged As Boolean = True)
             Dim t = FindTab(_defaultTabName)
             If t Is Nothing OrElse Not t.IsVisible OrElse t.Window Is Nothing Then t = _tabs.FirstOrDefault(Function(x) x.IsVisible AndAlso x.Window IsNot Nothing)
@@ -119,7 +120,8 @@ Namespace Layout.Tabs
         Public Sub SelectTab(t As Tab, Optional isRaiseTabChanged As Boolean = True)
             If t?.Window Is Nothing Then Exit Sub
             ' Selecting the tab already shown changes nothing, so it raises no TabChanged.
-            If TabDock.ActiveWindow Is t.Window Then isRaiseTabChanged = False
+            Dim isChanged = TabDock.ActiveWindow IsNot t.Window
+            If Not isChanged Then isRaiseTabChanged = False
             _isSelecting = True
             Try
                 TabDock.ActivateWindow(t.Window)
@@ -128,6 +130,8 @@ Namespace Layout.Tabs
             End Try
             ' A hidden tab can't be shown: nothing changed, so nothing is raised (a screen re-selecting it would loop).
             If isRaiseTabChanged AndAlso TabDock.ActiveWindow Is t.Window AndAlso Not Settings.WFSV.IsSuppressEvents Then RaiseEvent TabChanged(Me, EventArgs.Empty)
+            ' Told not to (the screen is refreshing), the tab now shown is loaded when the refresh ends (ResumeDrawing).
+            If isChanged AndAlso Not isRaiseTabChanged AndAlso TabDock.ActiveWindow Is t.Window Then _isLoadPending = True
         End Sub
 
         Private Sub SelectByOffset(offset As Integer)
@@ -163,6 +167,9 @@ Namespace Layout.Tabs
         Public Sub ResumeDrawing()
             TabDock.ResumeLayout()
             TabDock.Refresh()
+            Dim isLoad = _isLoadPending
+            _isLoadPending = False
+            If isLoad AndAlso Not Settings.WFSV.IsSuppressEvents Then RaiseEvent TabChanged(Me, EventArgs.Empty)
         End Sub
 
     End Class
