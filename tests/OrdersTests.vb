@@ -204,10 +204,15 @@ Public Class OrdersTests
 
     Dim sign = Function() dal.DestructionCertificate_Sign.Execute(Nothing, Nothing, Nothing, Nothing, Nothing, id)
     Assert.Equal("*Your user has no signature image to sign with", sign().ErrorMessage)
-    Using image As New System.Drawing.Bitmap(20, 10), png As New MemoryStream()
-      image.Save(png, System.Drawing.Imaging.ImageFormat.Png)
-      Scalar(_db, "UPDATE dbo.DBUser SET SignatureImage = @p0 WHERE UserName = @p1", png.ToArray(), DatabaseFixture.User)
+    ' The signer's signature image as Users' Select Signature Image reads it (ImageHelper).
+    Dim picked = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".png")
+    Using image As New System.Drawing.Bitmap(20, 10)
+      image.Save(picked, System.Drawing.Imaging.ImageFormat.Png)
     End Using
+    Dim reader As New GALROREN.Common.Helpers.ImageHelper
+    Dim signature = reader.CreateImage(picked)
+    Assert.True(signature IsNot Nothing, reader.ErrorMessage)
+    Scalar(_db, "UPDATE dbo.DBUser SET SignatureImage = @p0 WHERE UserName = @p1", signature, DatabaseFixture.User)
     Dim signed = sign()
     Assert.True(signed.Success, signed.ErrorMessage)
     Dim status = Function() CInt(Scalar(_db, "SELECT DestructionCertificateStatusID FROM dbo.DestructionCertificate WHERE DestructionCertificateID = @p0", id))
