@@ -349,17 +349,9 @@ Public Class AssetFlowScreensTests
     Dim order = NewOrder(_db, "AFS contract req")
     Dim contract = _dal.ServiceContract.Save(1, order.ClientID, True, Nothing, Nothing, "AFS req " & order.ClientID, 1, False, Nothing, True)
     Assert.True(_dal.ServiceContract_Confirm.Execute(contract.ReturnValue, False).Success)
-    Ui.OnUI(_form, Function()
-                     RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.Configuration),
-                       New GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.SpawnParameters With {.AssetTypeID = 1, .ConsignmentClientID = order.ClientID}, False)
-                     Return True
-                   End Function)
-    Dim fields As GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.Fields = Nothing
-    Ui.WaitUntil(Function() Ui.OnUI(_form, Function()
-                                             fields = TryCast(TryCast(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)?.Configuration.Fields,
-                                                              GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.Fields)
-                                             Return fields IsNot Nothing
-                                           End Function), "Service Contract Req Details")
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.Configuration),
+                           New GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.SpawnParameters With {.AssetTypeID = 1, .ConsignmentClientID = order.ClientID}, False))
     Assert.Equal(PermissionType.FullAccess, Ui.OnUI(_form, Function() fields.ServiceContractIDComboBox.ControlPermissions.CurrentPermissionType))
   End Sub
 

@@ -223,15 +223,8 @@ Public Class AssetDestructionScreenTests
     Dim cage = NewCage(_db)
     CheckIn(dal, order.SalesOrderID, cage, "ODS-" & order.SalesOrderID)
     Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
-    Ui.OnUI(_form, Function()
-                     RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrderLine_Destruction.List.Configuration), New GALROREN.Main.Screens.SalesOrderLine_Destruction.List.SpawnParameters, False)
-                     Return True
-                   End Function)
-    Dim fields As GALROREN.Main.Screens.SalesOrderLine_Destruction.List.Fields = Nothing
-    Ui.WaitUntil(Function() Ui.OnUI(_form, Function()
-                                             fields = TryCast(TryCast(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)?.Configuration.Fields, GALROREN.Main.Screens.SalesOrderLine_Destruction.List.Fields)
-                                             Return fields IsNot Nothing
-                                           End Function), "Asset Destruction")
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.SalesOrderLine_Destruction.List.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrderLine_Destruction.List.Configuration), New GALROREN.Main.Screens.SalesOrderLine_Destruction.List.SpawnParameters, False))
 
     Dim destroyEnabled = Ui.OnUI(_form, Function()
                                           fields.StockCageStockLocationNameFilterTextBox.Value = cage
