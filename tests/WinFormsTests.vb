@@ -88,6 +88,7 @@ Public Class WinFormsTests
     Private Class DisplayColumns
         Public Shared ReadOnly Property Name As New RalnoRo.WinForms.Controls.Grids.GridColumn("Name", RalnoRo.WinForms.Controls.Grids.ColumnType.Text, "Name", designPermissionType:=PermissionType.ReadOnly)
         Public Shared ReadOnly Property Open As New RalnoRo.WinForms.Controls.Grids.GridColumn("OPENBUTTON", RalnoRo.WinForms.Controls.Grids.ColumnType.Button, "Open >>")
+        Public Shared ReadOnly Property Count As New RalnoRo.WinForms.Controls.Grids.GridColumn("Count", RalnoRo.WinForms.Controls.Grids.ColumnType.Integer, "Count", designPermissionType:=PermissionType.ReadOnly)
     End Class
 
     <Theory>

@@ -351,8 +351,8 @@ Namespace Controls.Grids
         Public Overrides Sub ApplyFullAccess()
             MyBase.ApplyFullAccess()
             TelerikGrid.ReadOnly = False
-            ' A grid with no column to type into (Stocktake Details' Stock Cages) offers no blank row.
-            TelerikGrid.AllowAddNewRow = IsInsertable AndAlso TelerikGrid.Columns.Any(Function(c) c.IsVisible AndAlso Not c.ReadOnly AndAlso Not TypeOf c Is ButtonGridColumn)
+            ' A grid with no column to type into (Stocktake Details' Stock Cages: its counts are designed read-only) offers no blank row.
+            TelerikGrid.AllowAddNewRow = IsInsertable AndAlso TelerikGrid.Columns.Any(Function(c) c.IsVisible AndAlso Not c.ReadOnly AndAlso Not TypeOf c Is ButtonGridColumn AndAlso FindColumn(c.Name).ControlPermissions.CurrentPermissionType = PermissionType.FullAccess)
         End Sub
 
         Public Overrides Sub ApplyReadOnly()
