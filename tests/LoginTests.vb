@@ -20,7 +20,7 @@ Public Class LoginTests
     Assert.True(result.Success, result.ErrorMessage)
     Assert.False(result.IsTwoFactorAccessCodeRequired)
 
-    Dim dal = OpenDataLayer()
+    Dim dal = OpenDataLayer(_db)
     Dim user = dal.DBUser.Get(result.DBUserID)
     Assert.True(user.Success AndAlso user.IsSingleRow, user.ExtendedErrorMessage)
     Dim userName = user.Data.Rows(0).Field(Of String)(Silos.DBUser.Fields.USERNAME)
@@ -47,7 +47,7 @@ Public Class LoginTests
   ''' </summary>
   <Fact>
   Public Sub SessionBegunBeforeAForcedLogOutIsRefusedWithItsNotes()
-    Dim dal = OpenDataLayer()
+    Dim dal = OpenDataLayer(_db)
     Dim saved = dal.DBUser.Save(Nothing, "Forced", "forced@localhost", True, Nothing, "FL", "forced" & Guid.NewGuid().ToString("N").Substring(0, 8), 3, False, Nothing, Nothing, False, False, Nothing, False, False)
     Assert.True(saved.Success, saved.ExtendedErrorMessage)
     Dim loggedIn = Date.Now.AddSeconds(-5)
@@ -62,7 +62,7 @@ Public Class LoginTests
   ''' <summary>Every role, seeded or added in User Roles, has a permission per security group for Role Permissions to change.</summary>
   <Fact>
   Public Sub EveryRoleHasAPermissionPerSecurityGroup()
-    Dim dal = OpenDataLayer()
+    Dim dal = OpenDataLayer(_db)
     Dim role = dal.DBUserRole.Save(Nothing, "Role " & Guid.NewGuid().ToString("N").Substring(0, 8), False, False, False, Nothing)
     Assert.True(role.Success, role.ExtendedErrorMessage)
     Dim groups = dal.DBSecurityGroup.Get(False).Data.Rows.Count
@@ -73,11 +73,5 @@ Public Class LoginTests
       Assert.All(permissions, Sub(r) Assert.Equal(3, r.Field(Of Integer)("PERMISSIONTYPEID")))
     Next
   End Sub
-
-  Private Function OpenDataLayer() As AppDBService
-    Dim dal = _db.NewDataLayer()
-    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
-    Return dal
-  End Function
 
 End Class

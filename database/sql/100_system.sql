@@ -10,6 +10,11 @@ CREATE FUNCTION dbo.fn_CurrentDBUserID() RETURNS integer LANGUAGE sql STABLE AS 
     ORDER BY c.ConfigID LIMIT 1
 $$;
 
+-- Helper: that user's initials (who added or last updated a row).
+CREATE FUNCTION dbo.fn_CurrentUserInitials() RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT u.UserInitials FROM dbo.DBUser u WHERE u.DBUserID = dbo.fn_CurrentDBUserID()
+$$;
+
 -- ---------------------------------------------------------------------------------------------------
 -- Initialisation
 -- ---------------------------------------------------------------------------------------------------

@@ -47,7 +47,7 @@ $$;
 
 -- Who added a stock location and when ("Created By"): the user's initials and the date and time.
 CREATE FUNCTION dbo.stocklocation_addedtext() RETURNS text LANGUAGE sql STABLE AS $$
-    SELECT concat_ws(' ', (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID()),
+    SELECT concat_ws(' ', dbo.fn_CurrentUserInitials(),
                      to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
 $$;
 

@@ -130,7 +130,7 @@ BEGIN
     UPDATE dbo.stocktakeasset s SET assetserialno = a.assetserialno, assetmodelid = coalesce($2, a.assetmodelid), assettypeid = a.assettypeid,
         badgeclientid = $4, labelclientid = $5, manufacturerid = $6, manufacturerserialno = $7, manufactureyear = $8, moduleserialno = $9,
         filerefid = $12, stocklocationid = l.stocklocationid, addeddatetime = localtimestamp,
-        addedbyuserinitials = (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID()),
+        addedbyuserinitials = dbo.fn_CurrentUserInitials(),
         consignmentclientid = a.consignmentclientid, assetstatusid = a.assetstatusid, webuid = $15,
         resortstocklayerstocklocationfullname = CASE WHEN nullif($13, '') IS NOT NULL THEN $13 || ' - L' || $14 END,
         hasresort = nullif($13, '') IS NOT NULL, hasnoresort = nullif($13, '') IS NULL
@@ -177,7 +177,7 @@ BEGIN
         isnotdeliverypallet = s.stocklocationtypeid <> 2, stockcagestocklocationid = CASE WHEN s.stocklocationtypeid = 3 THEN s.stocklocationid END,
         handlingunitstocklocationid = CASE WHEN s.stocklocationtypeid = 7 THEN s.stocklocationid END,
         addeddatetime = localtimestamp, canbedeleted = true,
-        addedbyuserinitials = (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID())
+        addedbyuserinitials = dbo.fn_CurrentUserInitials()
     WHERE i.stocktakeitemid = usp_SaveStocktakeItem.stocktakeitemid;
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
 END $$;

@@ -418,7 +418,7 @@ RETURNS SETOF dbo."usp_getstocktakeasset_fulllist_row" LANGUAGE sql STABLE AS $$
            t."tempstocklocationfullname",
            t."tempstocklocationid"
     FROM dbo."stocktakeasset" t
-    WHERE t.stocktakeid = $4 AND ($3 IS NULL OR t.stocktakestocklocationid = $3) AND (nullif(btrim($6), '') IS NULL OR t.stocktakestocklocationid IN (SELECT x.stocktakestocklocationid FROM dbo.stocktakestocklocation x WHERE upper(x.stocklocationname) = upper(btrim($6)))) AND ($5 IS NULL OR t.stocktakeitemstatusid = $5) AND (NOT coalesce($1, false) OR t.addedbyuserinitials = (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID()))
+    WHERE t.stocktakeid = $4 AND ($3 IS NULL OR t.stocktakestocklocationid = $3) AND (nullif(btrim($6), '') IS NULL OR t.stocktakestocklocationid IN (SELECT x.stocktakestocklocationid FROM dbo.stocktakestocklocation x WHERE upper(x.stocklocationname) = upper(btrim($6)))) AND ($5 IS NULL OR t.stocktakeitemstatusid = $5) AND (NOT coalesce($1, false) OR t.addedbyuserinitials = dbo.fn_CurrentUserInitials())
     ORDER BY CASE WHEN $2 THEN t.addeddatetime END DESC NULLS LAST, t."stocktakeassetid" LIMIT CASE WHEN $2 THEN 10 END
 $$;
 

@@ -31,7 +31,7 @@ BEGIN
         WHERE t.debitcreditinvoicelinetypeid = $1;
     END IF;
     UPDATE dbo.debitcreditinvoicelinetype t SET lastupdateddatetime = localtimestamp,
-        lastupdatedbyuserinitals = (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID())
+        lastupdatedbyuserinitals = dbo.fn_CurrentUserInitials()
     WHERE t.debitcreditinvoicelinetypeid = $1;
 END $$;
 
@@ -40,7 +40,7 @@ CREATE FUNCTION dbo.usp_SaveDebitCreditInvoiceLineType_SortOrder(INOUT DebitCred
         SortOrder integer DEFAULT NULL)
 LANGUAGE sql AS $$
     UPDATE dbo.debitcreditinvoicelinetype t SET sortorder = $2, lastupdateddatetime = localtimestamp,
-        lastupdatedbyuserinitals = (SELECT u.userinitials FROM dbo.dbuser u WHERE u.dbuserid = dbo.fn_CurrentDBUserID())
+        lastupdatedbyuserinitals = dbo.fn_CurrentUserInitials()
     WHERE t.debitcreditinvoicelinetypeid = $1
     RETURNING t.debitcreditinvoicelinetypeid;
 $$;
