@@ -17,11 +17,10 @@ Namespace ImageMagick
     Jpeg
   End Enum
 
+  ''' <summary>The resolution a document is read at; images are read at their own, documents are not read.</summary>
   Public Class Density
     Public Sub New(x As Double)
-      Me.X = x
     End Sub
-    Public ReadOnly Property X As Double
   End Class
 
   Public Class MagickReadSettings
