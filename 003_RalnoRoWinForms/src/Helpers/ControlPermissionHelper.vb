@@ -202,7 +202,9 @@ Public Class ControlPermissionHelper
     If column IsNot Nothing AndAlso column.IsRequired Then Return False
     Dim baseControl = TryCast(control, RalnoRo.WinForms.Controls.Base.BaseControl)
     If baseControl Is Nothing Then Return True
-    Return Not baseControl.IsRequired AndAlso Not _isStateGoverned AndAlso Not IsChangeHandled(baseControl) AndAlso _designPermissionType <> PermissionType.AccessDenied
+    ' A full-access design adds nothing, so the handlers (found by reflection, on every read) are looked for last.
+    Return Not baseControl.IsRequired AndAlso Not _isStateGoverned AndAlso _designPermissionType <> PermissionType.AccessDenied AndAlso
+      _designPermissionType <> PermissionType.FullAccess AndAlso Not IsChangeHandled(baseControl)
   End Function
 
   ''' <summary>True where a handler is attached to the control's change event (the event's backing field).</summary>
