@@ -130,11 +130,34 @@ BEGIN
     WHERE j.JobID = v_jobid;
 END $$;
 
--- A schedule (DBSchedule row of a job definition) with a ScheduleTime falls due at that time each day.
-ALTER TABLE dbo.DBSchedule ADD COLUMN IF NOT EXISTS ScheduleTime time;
+-- A schedule (DBSchedule row of a job definition) with a ScheduleTime falls due at that time each day, or with
+-- RepeatMinutes every so many minutes from that time; not before its StartDateTime (a new database does not run
+-- the whole night's jobs at once).
+ALTER TABLE dbo.DBSchedule ADD COLUMN IF NOT EXISTS ScheduleTime time, ADD COLUMN IF NOT EXISTS RepeatMinutes integer,
+    ADD COLUMN IF NOT EXISTS StartDateTime timestamp;
+
+-- The schedule of each job definition that no procedure or screen queues: the jobs that pick up waiting work
+-- (invoice e-mails, approval warnings, conveyor photos) and the light refreshes the screens read every 5 minutes,
+-- the error log retry and SQL timeout alert hourly, the heavy calcs, overnight jobs, imports, validations and
+-- report generators once a night.
+INSERT INTO dbo.DBSchedule (ScheduleID, ScheduleName, SchedulerID, JobDefID, ScheduleTime, RepeatMinutes, StartDateTime)
+SELECT v.JobDefID, CASE v.RepeatMinutes WHEN 5 THEN 'Every 5 minutes' WHEN 60 THEN 'Hourly' ELSE 'Overnight' END, 1, v.JobDefID,
+       v.ScheduleTime::time, v.RepeatMinutes, localtimestamp
+FROM (VALUES (12, '00:00', 5), (250, '00:00', 5), (543, '00:00', 5), (545, '00:00', 5), (547, '00:00', 5), (551, '00:00', 5),
+             (552, '00:00', 5), (554, '00:00', 5), (707, '00:00', 5), (768, '00:00', 5), (769, '00:00', 5), (772, '00:00', 5),
+             (279, '00:00', 60), (703, '00:00', 60),
+             (614, '00:05', NULL), (278, '00:10', NULL), (280, '00:15', NULL), (281, '00:20', NULL), (688, '00:25', NULL),
+             (286, '00:30', NULL), (595, '00:35', NULL), (88, '00:40', NULL), (555, '01:00', NULL), (541, '01:05', NULL),
+             (540, '01:10', NULL), (550, '01:15', NULL), (735, '01:20', NULL), (625, '01:25', NULL), (544, '01:30', NULL),
+             (542, '01:35', NULL), (556, '01:40', NULL), (546, '01:45', NULL), (645, '01:50', NULL), (670, '01:55', NULL),
+             (784, '02:00', NULL), (695, '02:10', NULL), (216, '02:15', NULL), (635, '02:20', NULL), (640, '02:25', NULL),
+             (696, '02:30', NULL), (282, '03:00', NULL), (249, '03:10', NULL), (605, '03:15', NULL), (756, '03:20', NULL),
+             (752, '03:30', NULL), (754, '03:40', NULL), (788, '03:50', NULL), (789, '04:00', NULL), (766, '04:10', NULL)
+     ) AS v(JobDefID, ScheduleTime, RepeatMinutes)
+WHERE NOT EXISTS (SELECT 1 FROM dbo.DBSchedule d WHERE d.JobDefID = v.JobDefID);
 
 -- Silos/DBScheduleJob_TaskList: the tasks whose time has come and that have not run yet: the queued ones and
--- today's run of each daily schedule.
+-- the last due run of each schedule (today's, or the last of its repeats).
 CREATE TYPE dbo."usp_system_getdbschedulejob_tasklist_row" AS ("iscancelonerror" boolean, "isimmediate" boolean, "jobid" integer, "parametertext" text, "scheduledatetime" timestamp, "scheduleid" integer, "schedulename" text, "schedulerid" integer, "jobdefid" integer, "schedulername" text);
 CREATE FUNCTION dbo.usp_System_GetDBScheduleJob_TaskList(SchedulerID integer DEFAULT NULL)
 RETURNS SETOF dbo.usp_system_getdbschedulejob_tasklist_row LANGUAGE sql STABLE AS $$
@@ -144,11 +167,14 @@ RETURNS SETOF dbo.usp_system_getdbschedulejob_tasklist_row LANGUAGE sql STABLE A
         FROM dbo.DBScheduleJobQueue q JOIN dbo.DBScheduleJob j ON j.JobID = q.JobID
         WHERE q.ScheduleDateTime <= localtimestamp
         UNION ALL
-        SELECT d.IsCancelOnError, false, j.JobID, NULL, current_date + d.ScheduleTime, d.ScheduleID, d.ScheduleName,
+        SELECT d.IsCancelOnError, false, j.JobID, NULL, r.due, d.ScheduleID, d.ScheduleName,
                j.SchedulerID, j.JobDefID, (SELECT s.SchedulerName FROM dbo.DBScheduler s WHERE s.SchedulerID = j.SchedulerID)
         FROM dbo.DBSchedule d
         JOIN LATERAL (SELECT * FROM dbo.DBScheduleJob x WHERE x.JobDefID = d.JobDefID ORDER BY x.JobID LIMIT 1) j ON true
-        WHERE d.ScheduleTime IS NOT NULL AND current_date + d.ScheduleTime <= localtimestamp) t
+        CROSS JOIN LATERAL (SELECT CASE WHEN d.RepeatMinutes > 0
+                                        THEN date_bin(make_interval(mins => d.RepeatMinutes), localtimestamp, current_date + d.ScheduleTime)
+                                        ELSE current_date + d.ScheduleTime END AS due) r
+        WHERE d.ScheduleTime IS NOT NULL AND r.due <= localtimestamp AND (d.StartDateTime IS NULL OR r.due >= d.StartDateTime)) t
     WHERE ($1 IS NULL OR t.schedulerid = $1)
       AND NOT EXISTS (SELECT 1 FROM dbo.EventLog e WHERE e.JobID = t.jobid AND e.ScheduleDateTime = t.scheduledatetime)
     ORDER BY t.scheduledatetime, t.jobid

@@ -55,14 +55,17 @@ RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
 $$;
 
 
--- Silos/ClientInvoice_EmailList: the approved statements not yet sent as invoices.
+-- Silos/ClientInvoice_EmailList: the approved statements not yet sent as invoices; one is e-mailed when its client has
+-- invoice recipients (as the approval says), else listed until the job has stored its invoice file.
 CREATE TYPE dbo."usp_getclientinvoice_emaillist_row" AS ("clientid" integer, "clientinvoiceid" integer, "clientname" text, "invoiceref" text, "isemailinvoice" boolean);
 CREATE FUNCTION dbo.usp_GetClientInvoice_EmailList()
 RETURNS SETOF dbo.usp_getclientinvoice_emaillist_row LANGUAGE sql STABLE AS $$
-    SELECT t.ClientID, t.ClientInvoiceID, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = t.ClientID), t.InvoiceRef,
-           coalesce(t.IsEmailInvoice, false)
+    SELECT t.ClientID, t.ClientInvoiceID, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = t.ClientID), t.InvoiceRef, e.isemail
     FROM dbo.ClientInvoice t
+    CROSS JOIN LATERAL (SELECT t.IsEmailInvoice OR EXISTS (SELECT 1 FROM dbo.Contact k WHERE k.ClientID = t.ClientID AND k.IsInvoiceRecipient
+                                                                  AND k.IsActive AND k.EmailAddress IS NOT NULL) AS isemail) e
     WHERE t.InvoiceStatusID = 7 AND NOT coalesce(t.IsInvoiceSent, false)
+      AND (e.isemail OR NOT EXISTS (SELECT 1 FROM dbo.ClientInvoiceFile f WHERE f.ClientInvoiceID = t.ClientInvoiceID AND f.IsPDFFile AND f.IsCSVFile))
     ORDER BY t.ClientInvoiceID
 $$;
 
