@@ -73,6 +73,18 @@ Public Class InvoicingTests
     Assert.Equal(0L, CLng(OrdersData.Scalar(_db, "SELECT count(*) FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID)))
   End Sub
 
+  ''' <summary>Client Details of a client with an active service contract has one (its Invoice Groups and Invoice Line Types
+  ''' tabs open), as the client list says.</summary>
+  <Fact>
+  Public Sub ClientWithAnActiveServiceContractHasOneInItsDetails()
+    Dim dal = OpenDataLayer(_db)
+    Dim clientId = NewOrder(_db, "Contract client").ClientID
+    Assert.True(dal.ServiceContract.Save(1, clientId, True, Nothing, Nothing, "Invoice group contract " & clientId, 1, False, Nothing, True).Success)
+
+    dal.ExpireAllCache()
+    Assert.True(dal.Client.Get(clientId).Data.Rows(0).Field(Of Boolean)(Silos.Client.Fields.HASSERVICECONTRACT))
+  End Sub
+
   ''' <summary>Client Prices: a price typed at the Price At Date is saved from that date (the row's FromDate) and shown there.</summary>
   <Fact>
   Public Sub PriceTypedInTheClientPricesListShowsAtItsPriceDate()

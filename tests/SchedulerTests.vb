@@ -130,6 +130,38 @@ Public Class SchedulerTests
     Assert.False(unknown.Success)
   End Sub
 
+  ''' <summary>
+  ''' The database's schedule runs the invoice e-mailer (12) every 5 minutes: at its next run the scheduler stand-in
+  ''' e-mails an approved statement to its client's invoice recipient and marks it Invoice Sent.
+  ''' </summary>
+  <Fact>
+  Public Sub ScheduledInvoiceEmailerSendsAnApprovedStatementToItsInvoiceRecipient()
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim dal = OpenDataLayer()
+    Dim order = NewOrder(_db, "Emailed client " & tag)
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), "EML-" & tag)
+    Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
+    Assert.True(dal.ClientPriceItem.Save(5D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, 38, Nothing).Success)
+    Assert.True(dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing).Success)
+    Dim invoiceId = CInt(Scalar("SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID))
+    Assert.True(dal.Contact.Save(Nothing, order.ClientID, Nothing, Nothing, $"pay-{tag}@example.test", Nothing, "Ann", True, False, "Payable", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, False, True, False).Success)
+    Assert.True(dal.ClientInvoice_StatementApproved.Execute(invoiceId, 1, "Approved").Success)
+    Dim before = _hosts.Messages().Count
+    Assert.Equal(1, CInt(Scalar("WITH s AS (UPDATE dbo.DBSchedule SET ScheduleTime = date_trunc('second', localtime) WHERE JobDefID = 12 AND RepeatMinutes = 5 RETURNING 1) SELECT count(*) FROM s")))
+
+    Dim output As String
+    Try
+      output = RunScheduler()
+    Finally
+      Scalar("UPDATE dbo.DBSchedule SET ScheduleTime = '00:00' WHERE JobDefID = 12")
+    End Try
+
+    Assert.Contains($"job {CInt(DBScheduleJob.CustomClientInvoiceEmailerdrgthnserverDRGTHN)} Success", output)
+    Threading.Thread.Sleep(500)
+    Assert.Contains(_hosts.Messages().Skip(before), Function(m) m.Contains($"pay-{tag}@example.test"))
+    Assert.Equal("Invoice Sent", CStr(Scalar("SELECT InvoiceStatusName FROM dbo.ClientInvoice WHERE ClientInvoiceID = @p0", invoiceId)))
+  End Sub
+
   ''' <summary>Address_DeleteOrphans (286): an address no row points to goes, a contact's stays.</summary>
   <Fact>
   Public Sub AddressDeleteOrphansDeletesOnlyUnreferencedAddresses()
