@@ -298,7 +298,7 @@ BEGIN
 END $$;
 
 -- Signing: the certificate given, else every unsigned certificate the list's filters show, with the signer's
--- signature image; they wait for their files (Signed Pending File), which job 195 makes at once.
+-- signature image and the weight as printed; they wait for their files (Signed Pending File), which job 195 makes at once.
 CREATE FUNCTION dbo.usp_ProcessDestructionCertificate_Sign(AssetTypeID integer DEFAULT NULL, ConsignmentClientID integer DEFAULT NULL,
         DBSearchText text DEFAULT NULL, DestroyedDateFrom date DEFAULT NULL, DestroyedDateTo date DEFAULT NULL,
         DestructionCertificateID integer DEFAULT NULL)
@@ -315,7 +315,7 @@ BEGIN
     UPDATE dbo.destructioncertificate c SET issigned = true, isunsigned = false, destructioncertificatestatusid = 2, trafficlightid = 1,
         signatureimage = v_image,
         signedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') || coalesce(' ' || v_user, ''),
-        signedbyuserdisplayname = coalesce(v_user, session_user)
+        signedbyuserdisplayname = coalesce(v_user, session_user), weighttext = c.weight::text
     WHERE NOT c.issigned
       AND ($6 IS NULL OR c.destructioncertificateid = $6)
       AND ($6 IS NOT NULL OR (($1 IS NULL OR c.assettypeid = $1) AND ($2 IS NULL OR c.consignmentclientid = $2)

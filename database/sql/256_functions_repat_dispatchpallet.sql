@@ -317,10 +317,16 @@ CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_DispatchPalletStockLocationID(Disp
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE
     v_cage text;
+    v_layer text;
 BEGIN
     v_cage := coalesce((SELECT coalesce(s.stockcagestocklocationname, 'C' || s.stocklocationid) FROM dbo.stocklocation s WHERE s.stocklocationid = $4),
                        (SELECT max(l.stockcagestocklocationname) FROM dbo.salesorderline l WHERE l.stockcagestocklocationid = $4));
-    UPDATE dbo.salesorderline l SET dispatchapprovedstatusid = 2, dispatchpalletstocklocationname = upper(btrim($2))
+    -- The cage's assets go on the pallet's first layer not yet complete (else its first).
+    v_layer := (SELECT y.stocklocationname FROM dbo.stocklocation y JOIN dbo.stocklocation p ON p.stocklocationid = y.parentstocklocationid
+                WHERE y.stocklocationtypeid = 9 AND p.stocklocationtypeid = 8 AND upper(p.stocklocationname) = upper(btrim($2))
+                ORDER BY y.isdispatchlayercomplete IS TRUE, y.stocklocationno LIMIT 1);
+    UPDATE dbo.salesorderline l SET dispatchapprovedstatusid = 2, dispatchpalletstocklocationname = upper(btrim($2)),
+        dispatchlayerstocklocationname = v_layer, dispatchlayerstocklocationfullname = upper(btrim($2)) || coalesce(' - L' || v_layer, '')
     WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid = 1 AND dbo.SalesOrderLine_IsInStock(l)
       AND (l.stockcagestocklocationid = $4 OR upper(dbo.SalesOrderLine_StockCageName(l)) = upper(v_cage));
     IF NOT FOUND THEN

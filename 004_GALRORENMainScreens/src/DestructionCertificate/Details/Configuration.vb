@@ -104,16 +104,17 @@ Public Class Configuration
         Try
 
             ' Should be the first class instantiated
-            _fields = New Fields(Me)
+            ' Each is built only when Nothing: a reopened screen keeps the controls it shows.
+            If _fields Is Nothing Then _fields = New Fields(Me)
             ' Order matters here. Controller wires button handlers to BusinessLogic methods, so
             ' Fields and BusinessLogic must exist before it. View is built last, after everything
             ' it may use.
-            _dataBinder = New DataBinder(Me)
+            If _dataBinder Is Nothing Then _dataBinder = New DataBinder(Me)
 
-            _businessLogic = New BusinessLogic(Me)
-            _controller = New Controller(Me)
+            If _businessLogic Is Nothing Then _businessLogic = New BusinessLogic(Me)
+            If _controller Is Nothing Then _controller = New Controller(Me)
 
-            _view = New View(Me)
+            If _view Is Nothing Then _view = New View(Me)
 
             ' Screen specific settings
             Fields.Tabs.SelectDefaultTab()
