@@ -170,6 +170,28 @@ Public Class DispatchTests
     Assert.Equal("Dispatched", dal.StockLocation_DispatchPallet.Get(palletId).Data.Rows(0).Field(Of String)("StockLocationStatusName"))
   End Sub
 
+  ''' <summary>
+  ''' Pick Whole Stock Cage puts the cage's assets on the pallet's first layer, so Dispatch Pallet Details counts them there.
+  ''' </summary>
+  <Fact>
+  Public Sub WholeStockCagePickedOntoAPalletIsCountedOnItsLayer()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Dispatch cage " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim cage = NewCage(_db)
+    CheckIn(dal, order.SalesOrderID, cage, "DWC-1-" & order.SalesOrderID, "DWC-2-" & order.SalesOrderID)
+    Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
+    For Each lineId In {"DWC-1-", "DWC-2-"}.Select(Function(s) CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", s & order.SalesOrderID)))
+      Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
+    Next
+    Assert.True(dal.DispatchOrder_AvailableToProcess.Execute(dispatchOrderId, False).Success)
+    Dim palletId = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 2, Nothing, Nothing).ReturnValue)
+
+    Dim picked = dal.SalesOrderLine_DispatchPalletStockLocationID.Execute(dispatchOrderId, "P" & palletId, Nothing, CInt(cage.Substring(1)))
+    Assert.True(picked.Success, picked.ErrorMessage)
+    Dim layers = dal.StockLocation_DispatchLayerList.Get(palletId).Data.AsEnumerable().Select(Function(r) (r.Field(Of String)("StockLocationName"), r.Field(Of Integer)("AssetCount")))
+    Assert.Equal({("1", 2), ("2", 0)}, layers)
+  End Sub
+
 End Class
 
 ''' <summary>The tab strip of the import details screens (003's own TabStrip).</summary>
@@ -201,7 +223,7 @@ Public Class HiddenTabTests
 
 End Class
 
-''' <summary>Asset Destruction (Dispatch menu) in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
+''' <summary>Asset Destruction (Dispatch menu) and Certificate of Destruction in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
 <Collection("database")>
 Public Class AssetDestructionScreenTests
   Implements IClassFixture(Of LoggedInWindow)
@@ -232,6 +254,38 @@ Public Class AssetDestructionScreenTests
                                           Return CType(fields.AddSalesOrderLine_DestructionButton.ButtonControl, System.Windows.Forms.Control).Enabled
                                         End Function)
     Assert.True(destroyEnabled)
+  End Sub
+
+  ''' <summary>
+  ''' A certificate signed in this program gets its files from job 195 in the scheduler (another program): its
+  ''' details, reopened from the list, show it Signed with the file to view. The signed certificate prints its weight.
+  ''' </summary>
+  <Fact>
+  Public Sub ReopenedCertificateShowsTheFilesJob195SavedAndPrintsItsWeight()
+    Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
+    Dim order = NewOrder(_db, "Certificate files")
+    Dim cage = NewCage(_db)
+    CheckIn(dal, order.SalesOrderID, cage, "CFJ-" & order.SalesOrderID)
+    Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
+    Assert.True(dal.SalesOrderLine_DestroyAll.Execute(Date.Today, cage, False).Success)
+    Dim id = CInt(Scalar(_db, "SELECT DestructionCertificateID FROM dbo.DestructionCertificate WHERE ConsignmentClientID = @p0", order.ClientID))
+    Assert.True(dal.DestructionCertificate.Save(id, 12.5D).Success)
+    ' The signer's image, for this signing only (OrdersTests signs first without one).
+    Dim hadImage = CBool(Scalar(_db, "SELECT SignatureImage IS NOT NULL FROM dbo.DBUser WHERE UserName = @p0", DatabaseFixture.User))
+    Scalar(_db, "UPDATE dbo.DBUser SET SignatureImage = coalesce(SignatureImage, '\x89504e47'::bytea) WHERE UserName = @p0", DatabaseFixture.User)
+    Dim signed = dal.DestructionCertificate_Sign.Execute(Nothing, Nothing, Nothing, Nothing, Nothing, id)
+    If Not hadImage Then Scalar(_db, "UPDATE dbo.DBUser SET SignatureImage = NULL WHERE UserName = @p0", DatabaseFixture.User)
+    Assert.True(signed.Success, signed.ErrorMessage)
+    Assert.Equal("12.5", dal.DestructionCertificate.Get(id).Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.DestructionCertificate.Fields.WEIGHTTEXT))
+
+    Dim open = Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.DestructionCertificate.Details.Configuration), New GALROREN.Main.Screens.DestructionCertificate.Details.SpawnParameters With {.DestructionCertificateID = id}, False)
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.DestructionCertificate.Details.Fields)(_form, open)
+    Dim shown = Function() Ui.OnUI(_form, Function() (CStr(fields.DestructionCertificateStatusNameTextBox.Value), fields.CertificateFileRefID))
+    Assert.Equal(("Signed Pending File", CType(Nothing, Integer?)), shown())
+    ' Job 195's save, made by the scheduler's own data layer.
+    Scalar(_db, "SELECT dbo.usp_SaveDestructionCertificate_FileRef(7, 8, @p0)", id)
+    Ui.OpenScreen(Of GALROREN.Main.Screens.DestructionCertificate.Details.Fields)(_form, open)
+    Assert.Equal(("Signed", CType(8, Integer?)), shown())
   End Sub
 
 End Class
