@@ -5290,36 +5290,6 @@ $$;
 -- SalesOrderLoad
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/SalesOrderLoad
-CREATE TYPE dbo."usp_getsalesorderload_row" AS ("drivername" text, "haulierbookingref" text, "haulierid" integer, "loadtypeid" integer, "notes" text, "salesorderloadid" integer, "vehiclereg" text, "salesordercount" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "salesorderloadstatusname" text, "trafficlightid" integer, "iscancelled" boolean, "iscomplete" boolean, "isdelivered" boolean, "addedtext" text, "cancelledtext" boolean, "loadfullname" text, "isdeliveredpartial" boolean, "originatorclientnametext" text, "loadnotext" text);
-CREATE FUNCTION dbo."usp_getsalesorderload"("salesorderloadid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderload_row" LANGUAGE sql STABLE AS $$
-    SELECT t."drivername",
-           t."haulierbookingref",
-           t."haulierid",
-           t."loadtypeid",
-           t."notes",
-           t."salesorderloadid",
-           t."vehiclereg",
-           (SELECT count(*)::int FROM dbo."salesorder" x WHERE x."salesorderloadid" = t."salesorderloadid"),
-           t."scheduledcollectiondate",
-           t."scheduleddeliverydate",
-           t."salesorderloadstatusname",
-           t."trafficlightid",
-           t."iscancelled",
-           t."iscomplete",
-           t."isdelivered",
-           t."addedtext",
-           t."cancelledtext",
-           t."loadfullname",
-           t."isdeliveredpartial",
-           t."originatorclientnametext",
-           t."loadnotext"
-    FROM dbo."salesorderload" t
-    WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
-    ORDER BY t."salesorderloadid"
-$$;
-
 -- Silos/SalesOrderLoad_List
 CREATE TYPE dbo."usp_getsalesorderload_list_row" AS ("drivername" text, "filtersalesorderid" integer, "haulierbookingref" text, "haulierid" integer, "hauliername" text, "hauliertypeid" integer, "lastupdatedtext" text, "loadno" integer, "loadtypeid" integer, "loadtypename" text, "salesordercount" integer, "salesorderloadid" integer, "vehiclereg" text, "filterconsignmentclientid" integer, "salesorderloadstatusname" text, "trafficlightid" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "hauliertypename" text, "filtersalesorderloadstatusid" integer, "originatorclientnametext" text);
 CREATE FUNCTION dbo."usp_getsalesorderload_list"("filtersalesorderid" integer DEFAULT NULL, "haulierid" integer DEFAULT NULL, "hauliertypeid" integer DEFAULT NULL, "loadno" integer DEFAULT NULL, "loadtypeid" integer DEFAULT NULL, "filterconsignmentclientid" integer DEFAULT NULL, "filtersalesorderloadstatusid" integer DEFAULT NULL, "scheduleddeliverydatefrom" date DEFAULT NULL, "scheduleddeliverydateto" date DEFAULT NULL)

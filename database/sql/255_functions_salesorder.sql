@@ -217,7 +217,7 @@ BEGIN
     IF EXISTS (SELECT 1 FROM dbo.salesorder o WHERE o.salesorderloadid = $1 AND o.salesorderstatusid NOT IN (1, 2, 7, 11)) THEN
         RAISE EXCEPTION '*The consignment load has delivered orders and cannot be cancelled';
     END IF;
-    UPDATE dbo.salesorderload l SET iscancelled = true, cancelledtext = true, trafficlightid = 3, salesorderloadstatusname = 'Cancelled'
+    UPDATE dbo.salesorderload l SET iscancelled = true, cancelledtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'), trafficlightid = 3, salesorderloadstatusname = 'Cancelled'
     WHERE l.salesorderloadid = $1;
     UPDATE dbo.salesorder o SET salesorderloadid = NULL WHERE o.salesorderloadid = $1;
 END $$;

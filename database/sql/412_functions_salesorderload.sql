@@ -1,0 +1,39 @@
+-- Consignment Loads (Silos/SalesOrderLoad): a load's cancelled text is a text (when it was cancelled, 255's
+-- usp_ProcessSalesOrderLoad_Cancel), as SalesOrderLoad.Details reads it. 210_functions_silos.sql leaves this
+-- procedure to this file.
+DO $$ BEGIN
+    IF (SELECT data_type FROM information_schema.columns WHERE table_schema = 'dbo' AND table_name = 'salesorderload'
+        AND column_name = 'cancelledtext') = 'boolean' THEN
+        ALTER TABLE dbo.salesorderload ALTER COLUMN cancelledtext DROP DEFAULT, ALTER COLUMN cancelledtext DROP NOT NULL,
+            ALTER COLUMN cancelledtext TYPE text USING NULL;
+    END IF;
+END $$;
+
+CREATE TYPE dbo."usp_getsalesorderload_row" AS ("drivername" text, "haulierbookingref" text, "haulierid" integer, "loadtypeid" integer, "notes" text, "salesorderloadid" integer, "vehiclereg" text, "salesordercount" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "salesorderloadstatusname" text, "trafficlightid" integer, "iscancelled" boolean, "iscomplete" boolean, "isdelivered" boolean, "addedtext" text, "cancelledtext" text, "loadfullname" text, "isdeliveredpartial" boolean, "originatorclientnametext" text, "loadnotext" text);
+CREATE FUNCTION dbo."usp_getsalesorderload"("salesorderloadid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderload_row" LANGUAGE sql STABLE AS $$
+    SELECT t."drivername",
+           t."haulierbookingref",
+           t."haulierid",
+           t."loadtypeid",
+           t."notes",
+           t."salesorderloadid",
+           t."vehiclereg",
+           (SELECT count(*)::int FROM dbo."salesorder" x WHERE x."salesorderloadid" = t."salesorderloadid"),
+           t."scheduledcollectiondate",
+           t."scheduleddeliverydate",
+           t."salesorderloadstatusname",
+           t."trafficlightid",
+           t."iscancelled",
+           t."iscomplete",
+           t."isdelivered",
+           t."addedtext",
+           t."cancelledtext",
+           t."loadfullname",
+           t."isdeliveredpartial",
+           t."originatorclientnametext",
+           t."loadnotext"
+    FROM dbo."salesorderload" t
+    WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
+    ORDER BY t."salesorderloadid"
+$$;
