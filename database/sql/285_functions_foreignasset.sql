@@ -1,7 +1,7 @@
 -- Foreign assets (screens SalesOrderLine_ForeignAssetPendingSummary/PendingBreakdown/ConfirmedSummary.List,
 -- ForeignAssetActionImport.Details and the e-mail jobs they queue), written by hand. A consignment order line
--- in stock is a foreign asset when its match type says so (Foreign Asset Pending 4 / Confirmed 10), it is
--- flagged foreign, or its asset is owned by a client other than the consignment client. It is pending while
+-- in stock is a foreign asset when its match type says so (Foreign Asset Pending 4 / Confirmed 10) or it is
+-- flagged foreign (check-in marks them). It is pending while
 -- its foreign asset status (Enums.ForeignAssetStatus) is up to Decision In Progress (4), confirmed from
 -- Originator Email Not Sent (5) on or with match type 10; the originator is the owner client.
 -- 210_functions_silos.sql leaves these procedures to this file.
@@ -34,8 +34,7 @@ RETURNS text LANGUAGE sql STABLE AS $$
         WHEN l.checkedindate IS NULL OR l.destroyeddate IS NOT NULL OR l.dispatcheddate IS NOT NULL OR coalesce(l.isdestroyed, false)
             THEN NULL
         WHEN l.assetmatchtypeid = 11 THEN NULL -- decided not foreign (Added At Check In Ex Foreign Asset)
-        WHEN NOT (coalesce(l.assetmatchtypeid IN (4, 10), false) OR coalesce(l.isforeignasset, false)
-                  OR coalesce(dbo.ForeignAsset_OwnerClientID(l) <> l.consignmentclientid, false)) THEN NULL
+        WHEN NOT (coalesce(l.assetmatchtypeid IN (4, 10), false) OR coalesce(l.isforeignasset, false)) THEN NULL
         WHEN l.assetmatchtypeid = 10 OR coalesce(l.foreignassetstatusid, 1) >= 5 THEN 'C'
         ELSE 'P' END
 $$;
