@@ -342,7 +342,10 @@ BEGIN
     IF EXISTS (SELECT 1 FROM dbo.undorepatassetactionimport i WHERE i."OwnerClientID" = $1 AND NOT coalesce(i."IsValid", false)) THEN
         RAISE EXCEPTION '*All invalid rows must be resolved or discarded before the repat asset decisions can be undone';
     END IF;
-    UPDATE dbo.salesorderline l SET repatassetdecisionid = NULL, repatassetactionid = NULL, hasrepatassetactionid = NULL
+    -- the line is no longer approved nor owned: it awaits its suggested owner again (else the industry list)
+    UPDATE dbo.salesorderline l SET repatassetdecisionid = NULL, repatassetactionid = NULL, hasrepatassetactionid = NULL,
+        repatassetstatusid = CASE WHEN l.suggestedownerclientid IS NULL THEN 4 ELSE 1 END, ownerclientid = NULL,
+        compositerepatassetdecisionid = NULL, compositerepatassetdecisiontext = NULL, iscompositelastrepatassetdecision = false
     FROM dbo.undorepatassetactionimport i
     WHERE i."OwnerClientID" = $1 AND i."IsValid" AND l.salesorderlineid IN
           (SELECT x.salesorderlineid FROM dbo.SalesOrderLine_OwnerRepatLine($1, i."AssetSerialNo") x);
