@@ -120,7 +120,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatlist_row" LANGUAGE sql STABLE AS $
            t."stocklocationname",
            t."stocklocationstocklocationname"
     FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
+    WHERE t."repatassetstatusid" IS NOT NULL AND ($1 IS NULL OR upper(t."assetserialno") = upper($1))
       AND ($2 IS NULL OR t."assettypeid" = $2)
       AND ($3 IS NULL OR t."compositeownerclientid" = $3)
       AND ($4 IS NULL OR t."locationid" = $4)
