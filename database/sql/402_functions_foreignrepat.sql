@@ -114,7 +114,8 @@ $$;
 
 -- Repat Assets (Decision): an owner's repat lines in decision are those its committed repat action file gave it
 -- (RepatAssetStatus Owner Decision In Progress 7, or Owner Import In Progress 8), the action's text their action
--- text; the screen's filters select among them.
+-- text; the screen's filters select among them. A line's service contract (a Transfer's) is the owner's for its
+-- asset type, from the list its Service Contract column offers, the default first.
 CREATE FUNCTION dbo.RepatAsset_IsInDecision(l dbo.salesorderline, AssetModelID integer, AssetTypeID integer, ClientID integer,
         RepatAssetActionTextID integer, ConsignmentClientID integer)
 RETURNS boolean LANGUAGE sql STABLE AS $$
@@ -173,10 +174,12 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatassetdecisioninprogresslist_row" L
            t.consignmentclientid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid), false,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.labelclientid),
            (SELECT x.manufacturername FROM dbo.manufacturer x WHERE x.manufacturerid = t.manufacturerid),
-           t.ownerclientid, t.repatassetactiontext, t.repatassetactiontextid, t.salesorderlineid, t.servicecontractid,
+           t.ownerclientid, t.repatassetactiontext, t.repatassetactiontextid, t.salesorderlineid, c.servicecontractid,
            (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid),
-           t.shortrepatassetactiontext, t.servicecontractid
+           t.shortrepatassetactiontext, c.servicecontractid
     FROM dbo.salesorderline t
+    LEFT JOIN LATERAL (SELECT x.servicecontractid FROM dbo.usp_GetServiceContract_SimpleList($3, t.assettypeid, NULL, NULL, true, false, true, true) x
+        ORDER BY (SELECT s.isdefault FROM dbo.servicecontract s WHERE s.servicecontractid = x.servicecontractid) DESC NULLS LAST LIMIT 1) c ON true
     WHERE dbo.RepatAsset_IsInDecision(t, $1, $2, $3, $4, $5) AND ($6 IS NULL OR t.ownerclientid = $6) AND ($7 IS NULL OR t.salesorderid = $7)
     ORDER BY t.salesorderlineid
 $$;
