@@ -66,8 +66,8 @@ Public Class ForeignAssetTests
     Dim client = NewClient(_db, "Consignor")
     Dim owner = NewClient(_db, "Owner")
     Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    RunSql(_db, "INSERT INTO dbo.ClientAsset (AssetSerialNo, ClientID) VALUES ('FA1-' || @p1, @p0), ('FA2-' || @p1, @p0)", owner, tag)
     Dim orderId = CheckInOrder(_db, dal, client, Nothing, Nothing, "FA1-" & tag, "FA2-" & tag, "OWN-" & tag)
-    RunSql(_db, "UPDATE dbo.Asset SET OwnerClientID = @p0 WHERE AssetSerialNo LIKE 'FA%-' || @p1", owner, tag)
 
     Dim summary = dal.SalesOrderLine_ForeignAssetPendingSummaryList.Get(client)
     Assert.True(summary.Success AndAlso summary.IsSingleRow, summary.ExtendedErrorMessage)
@@ -155,8 +155,9 @@ Public Class ForeignAssetTests
 
   ''' <summary>
   ''' A line checked in on a Repatriation contract awaits its suggested owner's e-mail, which Email All Suggested
-  ''' finds; the owner's committed action file puts it in Repat Assets (Decision), and Apply All of Destruction
-  ''' Approved approves it for destruction.
+  ''' finds; it is no pending foreign asset, and the owner's Repat Asset Breakdown has it, not the consignor's plain
+  ''' line. The owner's committed action file puts it in Repat Assets (Decision), offered the owner's contract, and
+  ''' Apply All of Destruction Approved approves it for destruction; the owner's undo import takes that back.
   ''' </summary>
   <Fact>
   Public Sub RepatriationLineAwaitsItsSuggestedOwnerUntilTheOwnersDecision()
@@ -167,6 +168,14 @@ Public Class ForeignAssetTests
     Dim orderId = CInt(RunSql(_db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo) VALUES (@p0, @p0) RETURNING SalesOrderID", client))
     Dim lineId = CInt(RunSql(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, SuggestedOwnerClientID) VALUES (@p0, @p1, @p2) RETURNING SalesOrderLineID", orderId, serial, owner))
     Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=orderId, AssetSerialNo:=serial, SalesOrderLineID:=lineId, ServiceContractID:=contract, AssetTypeID:=1).Success)
+    Dim plainOrder = CheckInOrder(_db, dal, client, Nothing, Nothing, "PLN-" & serial)
+    For Each id In {orderId, plainOrder}
+      Assert.True(dal.SalesOrder_CalcTotals.Execute(id, Nothing, Nothing, Nothing, False, Nothing).Success)
+    Next
+    Assert.Equal(0, dal.SalesOrderLine_ForeignAssetPendingSummaryList.Get(client).Data.Rows.Count)
+    Assert.Equal(0, dal.SalesOrderLine_RepatList.Get(CompositeOwnerClientID:=client).Data.Rows.Count)
+    Assert.Equal(serial, dal.SalesOrderLine_RepatList.Get(CompositeOwnerClientID:=owner).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
+    Dim ownerContract = CInt(RunSql(_db, "INSERT INTO dbo.ServiceContract (ServiceContractName, ClientID, AssetTypeID, IsActive, IsConfirmed, IsDefault) VALUES ('Owned', @p0, 1, true, true, true) RETURNING ServiceContractID", owner))
     Assert.True(dal.Contact.Save(Nothing, owner, Nothing, Nothing, "own@example.com", Nothing, "Own", True, False, "Er", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, True, False, False).Success)
 
     Dim summary = dal.SalesOrderLine_RepatSummaryList.Get(owner, True, False)
@@ -176,9 +185,16 @@ Public Class ForeignAssetTests
     Assert.True(dal.RepatAssetActionImport_Validate.Execute(action.ReturnValue).Success)
     Assert.True(dal.RepatAssetAction_Commit.Execute(action.ReturnValue).Success)
 
-    Assert.Equal(serial, dal.SalesOrderLine_RepatAssetDecisionInProgressList.Get(ClientID:=owner).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
+    Dim inDecision = dal.SalesOrderLine_RepatAssetDecisionInProgressList.Get(ClientID:=owner).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({serial, CStr(ownerContract)}, {inDecision.Field(Of String)("ASSETSERIALNO"), CStr(inDecision.Field(Of Integer?)("SERVICECONTRACTID"))})
     Assert.True(dal.SalesOrderLine_RepatAssetDecision.Execute(OwnerClientID:=owner, RepatAssetDecisionID:=CInt(Constants.Enums.RepatAssetDecision.DestructionApproved)).Success)
     Assert.Equal(CInt(Constants.Enums.RepatAssetStatus.ApprovedForDestruction), RunSql(_db, "SELECT RepatAssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId))
+
+    ' The undo import's rows as ExcelImport_UndoRepatAssetAction bulk-copies them; Confirm commits them.
+    RunSql(_db, "INSERT INTO dbo.UndoRepatAssetActionImport (""RowNo"", ""AssetSerialNo"", ""OwnerClientID"") VALUES (1, @p0, @p1)", serial, owner)
+    Assert.True(dal.UndoRepatAssetActionImport_Validate.Execute(owner).Success)
+    Assert.True(dal.UndoRepatAssetAction_Commit.Execute(owner).Success)
+    Assert.Equal("1/", RunSql(_db, "SELECT RepatAssetStatusID || '/' || coalesce(OwnerClientID::text, '') FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId))
   End Sub
 
   ''' <summary>

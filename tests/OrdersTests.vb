@@ -161,6 +161,20 @@ Public Class OrdersTests
     File.Delete(workbook)
   End Sub
 
+  ''' <summary>Consignment Loads: Load Details reads a new load's number and cancelled text (none), and once the load
+  ''' is cancelled the text of when.</summary>
+  <Fact>
+  Public Sub ConsignmentLoadDetailsReadsItsCancelledText()
+    Dim dal = OpenDataLayer(_db)
+    Dim saved = dal.SalesOrderLoad.Save(Nothing, "HB-1", Nothing, 1, Nothing, Nothing, "AB12CDE", Nothing, Nothing)
+    Assert.True(saved.Success, saved.ErrorMessage)
+    Dim load = dal.SalesOrderLoad.Get(CInt(saved.ReturnValue))
+    Assert.Equal({"CL" & CInt(saved.ReturnValue).ToString("000000"), Nothing}, {load.GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.LOADNOTEXT), load.GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.CANCELLEDTEXT)})
+    Assert.True(dal.SalesOrderLoad_Cancel.Execute(CInt(saved.ReturnValue)).Success)
+    dal.ExpireAllCache()
+    Assert.StartsWith(Date.Now.ToString("dd/MM/yyyy"), dal.SalesOrderLoad.Get(CInt(saved.ReturnValue)).GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.CANCELLEDTEXT))
+  End Sub
+
   ''' <summary>
   ''' Destruction: the order's assets are approved by the screen's filters, the batch destruction at their cage
   ''' destroys them and makes one unsigned certificate (the client's address, its number as the files' prefix, its
