@@ -195,6 +195,8 @@ Public Class ForeignAssetTests
     Assert.True(dal.UndoRepatAssetActionImport_Validate.Execute(owner).Success)
     Assert.True(dal.UndoRepatAssetAction_Commit.Execute(owner).Success)
     Assert.Equal("1/", RunSql(_db, "SELECT RepatAssetStatusID || '/' || coalesce(OwnerClientID::text, '') FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId))
+    ' Marked sent as Email All Suggested marks it, so that job's runs in other tests (SchedulerTests) find no line of this owner.
+    Assert.True(dal.SalesOrderLine_RepatSuggestedOwnerEmailSent.Execute(lineId).Success)
   End Sub
 
   ''' <summary>
