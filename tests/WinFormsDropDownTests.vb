@@ -59,6 +59,7 @@ Public Class WinFormsDropDownTests
         Public Shared Property TypeID As New GridColumn("TYPEID", ColumnType.ComboBox, "Type")
         Public Shared Property ModelID As New GridColumn("MODELID", ColumnType.ComboBox, "Model")
         Public Shared Property IsActive As New GridColumn("ISACTIVE", ColumnType.CheckBox, "Active?")
+        Public Shared Property Count As New GridColumn("COUNT", ColumnType.Number, "Count")
     End Class
 
     ''' <summary>A maintenance list's grid (Hauliers, Manufacturer Models) on a form, loaded as its DataBinder does.</summary>
@@ -77,7 +78,7 @@ Public Class WinFormsDropDownTests
     Private Shared Function Choices(key As String, ParamArray rows As Object()()) As DataTable
         Dim table As New DataTable
         If key = "ID" Then
-            For Each name In {"ID", "NAME", "TYPEID", "MODELID", "ISACTIVE"}
+            For Each name In {"ID", "NAME", "TYPEID", "MODELID", "ISACTIVE", "COUNT"}
                 table.Columns.Add(name, If(name = "NAME", GetType(String), If(name = "ISACTIVE", GetType(Boolean), GetType(Integer))))
             Next
         Else
@@ -122,6 +123,21 @@ Public Class WinFormsDropDownTests
             grid.RefreshGrid(reloaded)
             Assert.Equal(3, native.Rows.Count)
             Assert.True(grid.IsDirty)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewRowTakesItsTextAndTickAtOnceWhenItsEmptyNumberCellIsPassed()
+        Using form As New Form
+            Dim grid = ListGrid(form)
+            Dim native = grid.Controls.OfType(Of RadGridView)().Single().GridControl
+            ' Client Details' Invoice Groups: a name typed in the blank row, Tab through its empty count, a tick; Save reads the row as it is.
+            native.CurrentCell = native.Rows(0).Cells("NAME")
+            native.EditingControl.Text = "North"
+            native.CurrentCell = native.Rows(0).Cells("COUNT")
+            native.CurrentCell = native.Rows(0).Cells("ISACTIVE")
+            GetType(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(native, {New DataGridViewCellEventArgs(native.Columns("ISACTIVE").Index, 0)})
+            Assert.Equal({"North", True, DBNull.Value}, {grid.Data.Rows(0)("NAME"), grid.Data.Rows(0)("ISACTIVE"), grid.Data.Rows(0)("COUNT")})
         End Using
     End Sub
 

@@ -28,7 +28,7 @@ Namespace Telerik.WinControls.UI
 
         ''' <summary>Builds the Windows Forms column that shows this column.</summary>
         Protected Friend Overridable Function CreateNativeColumn() As DataGridViewColumn
-            Return New DataGridViewTextBoxColumn
+            Return New DataGridViewTextBoxColumn With {.CellTemplate = New EmptyTextCell}
         End Function
 
         ''' <summary>Gives the Windows Forms column what may change after it is built.</summary>
@@ -94,6 +94,19 @@ Namespace Telerik.WinControls.UI
             Dim column = TryCast(OwningColumn, DataGridViewComboBoxColumn)
             Dim row = Choice(column, formattedValue, column?.DisplayMember)
             If row IsNot Nothing AndAlso row.Table.Columns.Contains(column.ValueMember) Then Return row(column.ValueMember)
+            Return MyBase.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter)
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' A text cell whose empty text is no value where its column holds numbers or dates (Mono's cell parses
+    ''' it as one, fails, and the cell can't be left: a new row's empty count kept its tick from counting).
+    ''' </summary>
+    Friend Class EmptyTextCell
+        Inherits DataGridViewTextBoxCell
+
+        Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As TypeConverter, valueTypeConverter As TypeConverter) As Object
+            If ValueType IsNot GetType(String) AndAlso Object.Equals(formattedValue, "") Then Return DBNull.Value
             Return MyBase.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter)
         End Function
     End Class
