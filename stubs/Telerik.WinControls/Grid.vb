@@ -286,7 +286,14 @@ Namespace Telerik.WinControls.UI
                 Return GridControl.DataSource
             End Get
             Set(value As Object)
-                GridControl.DataSource = value
+                ' Rows bound start no edit (Mono's EditOnEnter would edit their first cell, taking the focus from
+                ' the control that asked for them, whose Validated then binds again in the middle of this binding).
+                GridControl.EditMode = DataGridViewEditMode.EditProgrammatically
+                Try
+                    GridControl.DataSource = value
+                Finally
+                    GridControl.EditMode = DataGridViewEditMode.EditOnEnter
+                End Try
             End Set
         End Property
 
