@@ -2330,17 +2330,6 @@ $$;
 -- Silos/ConveyorOutput_Refresh
 
 -- Silos/ConveyorOutput_StockCageStockLocationName
-CREATE TYPE dbo."usp_getconveyoroutput_stockcagestocklocationname_row" AS ("stockcagestocklocationid" integer, "fullstockcagestocklocationname" text, "conveyormodeid" integer, "stockcagestocklocationname" text, "stocktakestocklocationid" integer);
-CREATE FUNCTION dbo."usp_getconveyoroutput_stockcagestocklocationname"("conveyormodeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getconveyoroutput_stockcagestocklocationname_row" LANGUAGE sql STABLE AS $$
-    SELECT t."stockcagestocklocationid",
-           t."fullstockcagestocklocationname",
-           t."conveyormodeid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           t."stocktakestocklocationid"
-    FROM dbo."conveyoroutput" t
-    ORDER BY t."conveyoroutputid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ConveyorStatus
@@ -4967,31 +4956,6 @@ $$;
 -- Silos/SalesOrderLine_OperativeProcessingRefresh
 
 -- Silos/SalesOrderLine_OriginalServiceContractList
-CREATE TYPE dbo."usp_getsalesorderline_originalservicecontractlist_row" AS ("assetserialno" text, "consignmentclientid" integer, "isselected" boolean, "originalassetmodelid" integer, "originalassetmodelname" text, "originalassettypeid" integer, "originalassettypename" text, "originalmanufacturerid" integer, "originalmanufacturername" text, "originalmanufactureyear" integer, "originalservicecontractfullname" text, "salesorderid" integer, "salesorderlineid" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_originalservicecontractlist"("consignmentclientid" integer DEFAULT NULL, "originalassetmodelid" integer DEFAULT NULL, "originalassettypeid" integer DEFAULT NULL, "originalmanufacturerid" integer DEFAULT NULL, "originalmanufactureyear" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_originalservicecontractlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."consignmentclientid",
-           t."isselected",
-           t."originalassetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."originalassetmodelid"),
-           t."originalassettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."originalassettypeid"),
-           t."originalmanufacturerid",
-           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."originalmanufacturerid"),
-           t."originalmanufactureyear",
-           t."originalservicecontractfullname",
-           t."salesorderid",
-           t."salesorderlineid"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-      AND ($2 IS NULL OR t."originalassetmodelid" = $2)
-      AND ($3 IS NULL OR t."originalassettypeid" = $3)
-      AND ($4 IS NULL OR t."originalmanufacturerid" = $4)
-      AND ($5 IS NULL OR t."originalmanufactureyear" = $5)
-      AND ($6 IS NULL OR t."salesorderid" = $6)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ProcessingComplete_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_processingcomplete_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
