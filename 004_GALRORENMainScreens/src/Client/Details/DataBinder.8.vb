@@ -100,9 +100,9 @@ Public Partial Class DataBinder
                         changedRow.Field(Of Integer?)(DAL.Silos.ModelGroup.Fields.MODELGROUPID),
                         changedRow.Field(Of String)(DAL.Silos.ModelGroup.Fields.MODELGROUPNAME),
                         changedRow.Field(Of Integer?)(DAL.Silos.ModelGroup.Fields.SERVICECONTRACTID),
-                        changedRow.Field(Of Boolean?)(DAL.Silos.ModelGroup.Fields.ISFOREIGNASSETMODELGROUP),
-                        changedRow.Field(Of Boolean?)(DAL.Silos.ModelGroup.Fields.ISREPATASSETMODELGROUP),
-                        changedRow.Field(Of Boolean?)(DAL.Silos.ModelGroup.Fields.ISACTIVE))
+                        changedRow.Field(Of Boolean?)(DAL.Silos.ModelGroup.Fields.ISFOREIGNASSETMODELGROUP).GetValueOrDefault,
+                        changedRow.Field(Of Boolean?)(DAL.Silos.ModelGroup.Fields.ISREPATASSETMODELGROUP).GetValueOrDefault,
+                        changedRow.Field(Of Boolean?)(DAL.Silos.ModelGroup.Fields.ISACTIVE).GetValueOrDefault)
                     If Not result.Success Then
                         If result.IsNotValidation Then MainForm.LogScreenProcResultError(result, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\Client\Client.Details\DataBinder.vb", NameOf(ModelGroup_ForeignAssetGrid_Save))
                         changedRow.SetField(Fields.ModelGroup_ForeignAssetGrid_Columns.COLUMN_ERRORTEXT.ColumnName, result.UserErrorMessage(Nothing, Nothing))

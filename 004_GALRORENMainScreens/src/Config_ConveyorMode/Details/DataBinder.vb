@@ -430,7 +430,8 @@ Namespace Config_ConveyorMode.Details
                         ConveyorOutputGrid_DATA.CacheItem = APSV.DataLayer.ConveyorOutput.Get(.ConveyorOutput_StockCageStockLocationIDFilterComboBox.SelectedValue, .ConveyorOutput_ConveyorModeIDFilterComboBox.SelectedValue)
                         If Not ConveyorOutputGrid_DATA.CacheItem.Success Then Throw New ScreenDataException(ConveyorOutputGrid_DATA.CacheItem)
                         .ConveyorOutputGrid.ControlPermissions.RuntimePermissionType = PermissionType.Editable
-                        With ConveyorOutputGrid_DATA.CacheItem.Data
+                        Dim data = ConveyorOutputGrid_DATA.CacheItem.Data
+                        With data
 
                             'ADD IN EXTRA COLUMNS
                             .Columns.Add(New Global.System.Data.DataColumn(Fields.ConveyorOutputGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Global.System.Boolean)) With {.DefaultValue = True})
@@ -486,7 +487,7 @@ Namespace Config_ConveyorMode.Details
                         End With
 
                         .ConveyorOutputGrid.ErrorData = Nothing
-                        .ConveyorOutputGrid.RefreshGrid(ConveyorOutputGrid_DATA.CacheItem.Data)
+                        .ConveyorOutputGrid.RefreshGrid(data)
                         .ConveyorOutputGrid.ControlPermissions.DesignPermissionType = PermissionType.Editable
 
                     Else
