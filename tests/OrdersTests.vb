@@ -322,6 +322,28 @@ Public Class OrdersTests
     Assert.Contains(3, dal.ClientInvoiceGroupType.Get(Nothing, True).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("ClientInvoiceGroupTypeID")))
   End Sub
 
+  ''' <summary>Update Service Contracts lists an order's checked-in lines of the asset type, not a destroyed one, with their
+  ''' current contract; Assign Service Contract to gives the contract to those lines and leaves the destroyed one.</summary>
+  <Fact>
+  Public Sub UpdateServiceContractsListsAndAssignsTheLinesNotDestroyed()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Contract lines " & Guid.NewGuid().ToString("N"))
+    Dim name = "USC " & order.ClientID
+    Dim contract = CInt(dal.ServiceContract.Save(1, order.ClientID, True, Nothing, Nothing, name, 1, False, Nothing, True).ReturnValue)
+    Dim serials = {"USC1-", "USC2-", "USC3-"}.Select(Function(s) s & order.SalesOrderID).ToArray()
+    For Each serial In serials
+      Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=serial, AssetTypeID:=1).Success)
+    Next
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET IsDestroyed = true WHERE AssetSerialNo = @p0", serials(2))
+    Dim listed = Function() dal.SalesOrderLine_OriginalServiceContractList.Get(order.ClientID, Nothing, 1, Nothing, Nothing, order.SalesOrderID).Data.AsEnumerable()
+    Assert.Equal(serials.Take(2), listed().Select(Function(r) r.Field(Of String)("AssetSerialNo")))
+
+    Assert.True(dal.SalesOrderLine_OriginalServiceContractID.Execute(order.ClientID, Nothing, 1, Nothing, Nothing, contract, order.SalesOrderID, Nothing).Success)
+    dal.ExpireAllCache()
+    Assert.Equal({name, name}, listed().Select(Function(r) r.Field(Of String)("OriginalServiceContractFullName")))
+    Assert.Equal(DBNull.Value, Scalar(_db, "SELECT ServiceContractID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serials(2)))
+  End Sub
+
   ''' <summary>Client.Details shows the client's main address (Address.Editor) and its key contact (Contact.Editor).</summary>
   <Fact>
   Public Sub ClientShowsItsMainAddressAndKeyContact()
@@ -337,6 +359,41 @@ Public Class OrdersTests
     Assert.Equal("2 Low Road", shown.Field(Of String)("Address1"))
     Assert.Equal("Leeds", shown.Field(Of String)("Town"))
     Assert.Equal("Kay Contact", shown.Field(Of String)("KeyContactName"))
+  End Sub
+
+  ''' <summary>Client Details' Repat and Foreign Model Groups grids take a row's Asset Type (their row check needs one) from
+  ''' the choices the screen gives the column.</summary>
+  <Fact>
+  Public Sub ModelGroupGridsOfferTheAssetTypes()
+    RalnoRo.WinForms.Settings.WFSV.CurrentUser = New RalnoRo.WinForms.Security.DBUser With {.DisplayName = "Test", .UserRole = "Admin",
+      .SecurityContext = New RalnoRo.WinForms.Security.SecurityContext(OpenDataLayer(_db).DBUserPermission.Get(DatabaseFixture.User).Data)}
+    Try
+      Dim fields As New GALROREN.Main.Screens.Client.Details.Fields(New GALROREN.Main.Screens.Client.Details.Configuration())
+      For Each grid In {fields.ModelGroup_RepatAssetGrid, fields.ModelGroup_ForeignAssetGrid}
+        Using form As New System.Windows.Forms.Form
+          form.Controls.Add(grid)
+          form.Show()
+          grid.Initialise()
+          Dim types As New DataTable
+          types.Columns.Add("ASSETTYPEID", GetType(Integer))
+          types.Columns.Add("ASSETTYPENAME", GetType(String))
+          types.Rows.Add(1, "Gas Meter")
+          types.Rows.Add(2, "Gas Regulator")
+          grid.SetComboData("ASSETTYPEID", types)
+          Dim groups As New DataTable
+          groups.Columns.Add("ASSETTYPEID", GetType(Integer))
+          groups.Columns.Add("MODELGROUPNAME", GetType(String))
+          groups.Rows.Add(2, "Group")
+          grid.RefreshGrid(groups)
+          Dim cell = grid.Controls.OfType(Of Telerik.WinControls.UI.RadGridView)().Single().GridControl.Rows(0).Cells("ASSETTYPEID")
+          Assert.True(cell.OwningColumn.Visible AndAlso Not cell.ReadOnly)
+          Assert.Equal("Asset Type", cell.OwningColumn.HeaderText)
+          Assert.Equal("Gas Regulator", cell.FormattedValue)
+        End Using
+      Next
+    Finally
+      RalnoRo.WinForms.Settings.WFSV.CurrentUser = Nothing
+    End Try
   End Sub
 
   ''' <summary>Asset Owner Summary lists the TorviNo client and a client with client assets, not another; the TorviNo

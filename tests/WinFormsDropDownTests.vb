@@ -150,4 +150,34 @@ Public Class WinFormsDropDownTests
         End Using
     End Sub
 
+    Private Class SearchColumns
+        Public Shared Property ID As New GridColumn("ID", ColumnType.Number)
+        Public Shared Property Name As New GridColumn("NAME", ColumnType.TextBox, "Name")
+        Public Shared Property SelectButton As New GridColumn("GRID_SELECTBUTTON", ColumnType.Button, "Select", 55)
+    End Class
+
+    ''' <summary>A search box that asks for rows (Select Consignment Order's Enter) keeps the focus while they are bound,
+    ''' so its Validated, which binds them again, does not come in the middle; the rows show.</summary>
+    <Fact>
+    Public Sub RowsBoundForASearchBoxLeaveItTheFocus()
+        Using form As New Form
+            Dim grid As New Grid("Grid", GetType(SearchColumns), "ID")
+            Dim search As New TextBox With {.Dock = DockStyle.Top}
+            form.Controls.AddRange({grid, search})
+            form.Show()
+            grid.Initialise()
+            ' Disabled until the first search, as Select Consignment Order's grid is.
+            grid.ControlPermissions.RuntimePermissionType = RalnoRo.WinForms.Security.PermissionType.Disabled
+            grid.ApplyPermissionType()
+            search.Focus()
+            ' As the search runs: the grid's state is reset and made normal, applied once the rows are in.
+            grid.ControlPermissions.ResetState()
+            grid.ControlPermissions.RuntimePermissionType = RalnoRo.WinForms.Security.PermissionType.Normal
+            AddHandler search.Validated, Sub(s, e) grid.RefreshGrid(Choices("ID", {1, "Fast Freight", 2, 21, False}))
+            grid.RefreshGrid(Choices("ID", {1, "Fast Freight", 2, 21, False}))
+            Assert.True(search.Focused)
+            Assert.Equal("Fast Freight", grid.Controls.OfType(Of RadGridView)().Single().GridControl.Rows(0).Cells("NAME").Value)
+        End Using
+    End Sub
+
 End Class
