@@ -10,6 +10,7 @@ Imports RalnoRo.WinForms.Security
 Imports RalnoRo.WinForms.Settings
 Imports Xunit
 Imports Harness = GALROREN.Main.Screens.ConveyorTestHarness.Details
+Imports Settings = GALROREN.Main.Screens.Config_ConveyorMode.Details
 
 <Collection("database")>
 Public Class ConveyorTests
@@ -111,6 +112,58 @@ Public Class ConveyorTests
     Shows(green, fields.ReSortResponseTextBox)
     Dim resorts = _dal.ConveyorAsset_List.Get(Date.Today, Date.Today).Data.AsEnumerable().Where(Function(r) r.Field(Of String)("AssetSerialNo").StartsWith(serial)).Select(Function(r) r.Field(Of String)("ConveyorStatusName")).ToList()
     Assert.Equal({"Error", "Error", "Success"}, resorts)
+  End Sub
+
+  ''' <summary>
+  ''' Conveyor Settings gives a stock cage on an open "With Resort" stocktake a lane for Stocktake Re-Sort (Stock Cage Lane
+  ''' Parameters' Save) and offers the cage for that mode with its place on the stocktake, the mode's setting; in that mode
+  ''' API Testing's Re-Sort sends the cage's asset to the lane.
+  ''' </summary>
+  <Fact>
+  Public Sub StocktakeReSortSendsACageOnTheStocktakeToItsLane()
+    Dim serial = "RSO" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim cage = OrdersData.NewCage(_db)
+    Dim order = OrdersData.NewOrder(_db, "Re-sort client " & serial).SalesOrderID
+    OrdersData.CheckIn(_dal, order, cage, serial)
+    Dim totals = _dal.SalesOrderLine_CalcTotals.Execute(SalesOrderID:=order)
+    Assert.True(totals.Success, totals.ErrorMessage)
+    Dim stocktake = CInt(_dal.StockTake.Save(Nothing, Nothing, 2, Nothing).ReturnValue)
+    Dim place = CInt(_dal.StocktakeStockLocation_StockCage.Save(stocktake, Nothing, cage).ReturnValue)
+    Dim refreshed = _dal.ConveyorOutput_Refresh.Execute()
+    Assert.True(refreshed.Success, refreshed.ErrorMessage)
+    Dim cageId = CInt(RunSql(_db, "SELECT StockLocationID FROM dbo.StockLocation WHERE StockLocationName = @p0", cage))
+
+    Dim cfg As New Settings.Configuration()
+    cfg.Initialise(New Settings.SpawnParameters())
+    Dim fields = CType(CType(cfg, RalnoRo.WinForms.Base.Configuration).Fields, Settings.Fields)
+    Dim binder As New Settings.DataBinder(cfg)
+    binder.RefreshControls()
+    binder.RefreshTabFilters_ConveyorOutputTab()
+    fields.ConveyorOutput_ConveyorModeIDFilterComboBox.SelectedValue = Enums.ConveyorMode.StocktakeReSort
+    binder.RefreshTabFilters_ConveyorOutputTab()
+    fields.ConveyorOutput_StockCageStockLocationIDFilterComboBox.SelectedValue = cageId
+    binder.Refresh_ConveyorOutputGrid()
+    Dim row = fields.ConveyorOutputGrid.Data.Rows.Cast(Of DataRow)().Single()
+    row("ConveyorLaneID") = 3
+    row("COLUMN_HASCHANGED") = True
+    fields.ConveyorOutputGrid.IsDirty = True
+    Assert.True(binder.ConveyorOutputGrid_Save())
+
+    Dim offered = _dal.ConveyorOutput_StockCageStockLocationName.Get(Enums.ConveyorMode.StocktakeReSort).Data.AsEnumerable().Single(Function(r) r.Field(Of Integer)("StockCageStockLocationID") = cageId)
+    Assert.Equal(place, offered.Field(Of Integer?)("StocktakeStockLocationID"))
+    Assert.True(_dal.Config_ConveyorModeID.Execute(Enums.ConveyorMode.StocktakeReSort, StocktakeReSortStocktakeStockLocationID:=place).Success)
+    Assert.False(WebServiceHelper.ExpireAllCache().IsCriticalError)
+    Dim harness As New Harness.Configuration()
+    harness.Initialise(New Harness.SpawnParameters())
+    Dim api = CType(CType(harness, RalnoRo.WinForms.Base.Configuration).Fields, Harness.Fields)
+    Dim logic As New Harness.BusinessLogic(harness)
+    api.UsernameTextBox.Value = DatabaseFixture.User
+    api.PasswordTextBox.Value = DatabaseFixture.Password
+    logic.Login_PostButton_Click(Nothing, Nothing)
+    logic.ConveyorLane_ByAssetSerialNo_ClearButton_Click(Nothing, Nothing)
+    api.ReSortAssetSerialNoTextBox.Value = serial
+    logic.ConveyorLane_ByAssetSerialNo_PostButton_Click(Nothing, Nothing)
+    Assert.Contains("""conveyorNo"": 3", CStr(api.ReSortResponseTextBox.Value))
   End Sub
 
   ''' <summary>The response box's traffic light, with the response as the message when it differs.</summary>
