@@ -46,6 +46,8 @@ Public Class ConveyorTests
       End Try
     Next
     WFSV.CurrentUser = New RalnoRo.WinForms.Security.DBUser With {.DisplayName = "Test", .UserRole = "Admin", .SecurityContext = New SecurityContext(_dal.DBUserPermission.Get(DatabaseFixture.User).Data)}
+    ' Each test's stand-in has a port of its own; the helper keeps the address it read first.
+    GetType(WebServiceHelper).GetField("_rootURL", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
   End Sub
 
   <Fact>
