@@ -89,6 +89,22 @@ Public Class InvoicingTests
     Assert.Equal(priceDate, row.Field(Of Date)(Silos.ClientPrice_List.Fields.CURRENTFROMDATE))
   End Sub
 
+  ''' <summary>Client Price Updates: a price the Client Prices grid saved from today with no end date is Current; one
+  ''' from tomorrow is not yet.</summary>
+  <Fact>
+  Public Sub PriceSavedByTheGridIsCurrentWhileTodayIsInItsDates()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Current price client")
+    Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
+    For Each fromDate In {Date.Today, Date.Today.AddDays(1)}
+      Assert.True(dal.ClientPriceItem.Save(4.5D, priceId, Nothing, fromDate, Nothing, order.ClientID, 38, Nothing).Success)
+    Next
+
+    dal.ExpireAllCache()
+    Dim items = dal.ClientPriceItem.Get(priceId).Data.AsEnumerable()
+    Assert.Equal({True, False}, items.Select(Function(r) r.Field(Of Boolean)(Silos.ClientPriceItem.Fields.ISCURRENT)))
+  End Sub
+
   ''' <summary>An asset checked in on an order counts as Checked In in Work In Progress and in Operative Activity.</summary>
   <Fact>
   Public Sub CheckedInAssetCountsInWorkInProgressAndOperativeActivity()

@@ -81,6 +81,19 @@ Public Class ReportScreensTests
     Assert.Equal(0, _dal.AssetServiceItem_CodeAndFailureList.Get(Date.Today, Date.Today, ConsignmentClientID:=order.ClientID, IsInStock:=True).Data.Rows.Count)
   End Sub
 
+  ''' <summary>Client Processing Report's breakdown: "Completed Processing Without Critical Fail?" is Yes for RPT-A, which
+  ''' passed both steps, and not for RPT-B, whose steps are all processed but one failed critically.</summary>
+  <Fact>
+  Public Sub ProcessingBreakdownCompletesWithoutCriticalFailOnlyTheLineThatHadNone()
+    Dim order = ProcessedOrder()
+    Dim line = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0 AND AssetSerialNo = 'RPT-B'", order.SalesOrderID))
+    Assert.True(_dal.AssetServiceItem.Save(CInt(Scalar(_db, "SELECT max(AssetServiceItemID) FROM dbo.AssetServiceItem WHERE SalesOrderLineID = @p0", line)), "OK", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).Success)
+    Assert.True(_dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, line).Success)
+
+    Dim rows = _dal.SalesOrderLine_ProcessingList.Get(Date.Today, Date.Today, ConsignmentClientID:=order.ClientID).Data.AsEnumerable()
+    Assert.Equal({"RPT-A True", "RPT-B False"}, rows.Select(Function(r) r.Field(Of String)("AssetSerialNo") & " " & r.Field(Of Boolean)("HasProcessingComplete")).OrderBy(Function(s) s))
+  End Sub
+
   ''' <summary>Check In Differences: a line the order expected as one model that was checked in as another is listed with
   ''' both; with "Has Service Contract Diff?" it is not, its contract being the expected one.</summary>
   <Fact>

@@ -113,6 +113,59 @@ Public Class StockScreensTests
     Assert.All({cage, first, second, rack}, Sub(name) Assert.Contains(name, cells))
   End Sub
 
+  ''' <summary>
+  ''' Lists show what their rows hold (issue 40): an asset checked in to a cage of a place has the place as its Stock
+  ''' Location in Assets and its CSV (with its contract's service type), its layer on Needs More Work and who moved it on
+  ''' its movements; a failure category its description, a template its file's name, a nominal code who saved it, new
+  ''' service steps their Step No, a place stocktake's items that place as expected, a conveyor check-in its status and arrival.
+  ''' </summary>
+  <Fact>
+  Public Sub ListsShowTheValuesTheirRowsHold()
+    Dim dal = OpenDal(_db)
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim locationId = CInt(RunSql(_db, "INSERT INTO dbo.Location (LocationName) VALUES ('Store ' || @p0) RETURNING LocationID", tag))
+    Dim rack = "RACK-" & locationId
+    Dim place = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, @p0, @p1, true) RETURNING StockLocationID", locationId, rack))
+    Dim cage = "C" & CInt(dal.StockLocation_AddStockCage.Execute(Nothing, 1, locationId, ParentStockLocationName:=rack).ReturnValue)
+    Dim client = NewClient(_db, "List client")
+    Dim contract = CInt(RunSql(_db, "INSERT INTO dbo.ServiceContract (ClientID, AssetTypeID, ServiceTypeID, ServiceContractName, IsActive, IsConfirmed) VALUES (@p0, 1, 3, 'Refurb', true, true) RETURNING ServiceContractID", client))
+    Dim order = CInt(RunSql(_db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo, LocationID, ScheduledDeliveryDate) VALUES (@p0, @p0, @p1, current_date) RETURNING SalesOrderID", client, locationId))
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order, AssetSerialNo:="LST-" & tag, AssetTypeID:=1, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1", ServiceContractID:=contract).Success)
+    RunSql(_db, "UPDATE dbo.SalesOrderLine SET MoreWorkReqYNAnswerID = 4 WHERE SalesOrderID = @p0", order)
+    Assert.True(dal.SalesOrder_CalcTotals.Execute(order, Nothing, Nothing, Nothing, False, Nothing).Success)
+
+    Dim asset = dal.Asset_List.Get(ConsignmentClientID:=client).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(rack, asset.Field(Of String)(Silos.Asset_List.Fields.INSTOCKSTOCKLOCATIONSTOCKLOCATIONNAME))
+    Dim exported = dal.Asset_Export.Get(ConsignmentClientID:=client).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({rack, "Triage Refurbishment"}, {exported.Field(Of String)(Silos.Asset_Export.Fields.INSTOCKSTOCKLOCATIONSTOCKLOCATIONNAME), exported.Field(Of String)(Silos.Asset_Export.Fields.SERVICETYPENAME)})
+    Assert.Equal(1, dal.SalesOrderLine_MoreWorkReq.Get(ConsignmentClientID:=client).Data.Rows(0).Field(Of Integer)(Silos.SalesOrderLine_MoreWorkReq.Fields.INSTOCKSTOCKLOCATIONNO))
+    Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), dal.Movement_AssetList.Get(asset.Field(Of Integer)(Silos.Asset_List.Fields.ASSETID)).Data.Rows(0).Field(Of String)(Silos.Movement_AssetList.Fields.ADDEDTEXT))
+
+    Dim category = CInt(dal.FailureCategory.Save("Scratched case " & tag, Nothing, "Scratch " & tag, "S" & tag, True, 1, False, False, False).ReturnValue)
+    Assert.Equal("Scratched case " & tag, dal.FailureCategory_List.Get(category).Data.Rows(0).Field(Of String)(Silos.FailureCategory_List.Fields.FAILURECATEGORYSHORTDESC))
+    Dim file = CInt(dal.FileRef.Save(Nothing, ".xlsx", "Template " & tag, Nothing, Nothing, Nothing, Nothing, Nothing).ReturnValue)
+    Dim template = CInt(dal.TemplateFile.Save(file, Nothing, Nothing, "Import " & tag).ReturnValue)
+    Assert.Equal($"Template {tag}.xlsx", dal.TemplateFile.Get(template).Data.Rows(0).Field(Of String)(Silos.TemplateFile.Fields.FILEREFFULLNAME))
+    Dim code = CInt(dal.NominalCode.Save(True, "N" & tag, Nothing, "Sales " & tag).ReturnValue)
+    For Each stepName In {"Visual", "Functional"}
+      Assert.True(dal.ServiceItem.Save(contract, Nothing, stepName, 1, False, False, False, Nothing, Nothing, True, Nothing).Success)
+    Next
+    Dim stocktake = CInt(dal.StockTake.Save(locationId, Nothing, 1, Nothing).ReturnValue)
+    Assert.True(dal.StocktakeStockLocation_StockLocation.Save(place, stocktake, Nothing).Success)
+    Dim pallet = "D" & CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, SalesOrderID, IsActive) VALUES (2, @p0, true) RETURNING StockLocationID", order))
+    Assert.True(dal.Config_ConveyorModeID.Execute(Constants.Enums.ConveyorMode.CheckIn, pallet).Success)
+    Dim conveyorCall = CInt(dal.AssetCheckIn.Save(Nothing, Nothing, "CNV-" & tag, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "U-" & tag, Nothing, False).ReturnValue)
+    Assert.True(dal.AssetCheckIn_Complete.Execute(conveyorCall).Success)
+
+    dal.ExpireAllCache()
+    Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), dal.NominalCode.Get().Data.AsEnumerable().Single(Function(r) r.Field(Of Integer)(Silos.NominalCode.Fields.NOMINALCODEID) = code).Field(Of String)(Silos.NominalCode.Fields.LASTUPDATEDTEXT))
+    Assert.Equal({1, 2}, dal.ServiceItem_List.Get(contract).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(Silos.ServiceItem_List.Fields.SORTORDER)))
+    Assert.Equal(rack, dal.StocktakeItem_FullList.Get(StocktakeID:=stocktake).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)(Silos.StocktakeItem_FullList.Fields.EXPECTEDSTOCKLOCATIONSTOCKLOCATIONFULLNAME))
+    Dim onConveyor = dal.SalesOrderLine_ConveyorList.Get(AssetSerialNo:="CNV-" & tag).Data.Rows(0)
+    Assert.Equal("Checked In Service Contract Req", onConveyor.Field(Of String)(Silos.SalesOrderLine_ConveyorList.Fields.ASSETSTATUSNAME))
+    Assert.Equal(Date.Today, onConveyor.Field(Of Date)(Silos.SalesOrderLine_ConveyorList.Fields.COMPOSITEDELIVERYDATE))
+  End Sub
+
   ''' <summary>A packet saved with two items (the editors' procedures) lists both items under the packet for its client only.</summary>
   <Fact>
   Public Sub PacketItemsAreListedForThePacketsClient()

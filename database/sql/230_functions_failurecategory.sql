@@ -9,7 +9,7 @@ CREATE FUNCTION dbo.usp_GetFailureCategory_List(FailureCategoryID integer DEFAUL
 RETURNS SETOF dbo."usp_getfailurecategory_list_row" LANGUAGE sql STABLE AS $$
     SELECT t."failurecategoryid",
            t."failurecategoryname",
-           t."failurecategoryshortdesc",
+           left(t."failurecategorydesc", 50), -- the short description the grid shows
            t."failurecode",
            t."isactive",
            t."serviceitemtypeid",

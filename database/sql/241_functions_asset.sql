@@ -31,12 +31,14 @@ BEGIN
             END IF;
             INSERT INTO dbo.movement (assetid, salesorderlineid, salesorderid, movementtypeid, fromstocklocationfullname,
                     tostocklocationfullname, tostocklocationid, toparentstocklocationid, istostocklayer, stockcagestocklocationid,
-                    assetserialno, assetmodelid, assettypeid, manufacturerid, consignmentclientid, servicecontractid, addeddatetime, salesorderno)
+                    assetserialno, assetmodelid, assettypeid, manufacturerid, consignmentclientid, servicecontractid, addeddatetime, salesorderno,
+                    addedbyuid, addedbyuserinitals, addedtext)
             VALUES (l.assetid, l.salesorderlineid, l.salesorderid, CASE WHEN v_old IS NULL THEN 1 ELSE 2 END,
                     coalesce(dbo.stocklocation_fullname(v_old), (SELECT d.stocklocationname FROM dbo.stocklocation d
                         WHERE d.stocklocationid = l.deliverypalletstocklocationid)),
                     dbo.stocklocation_fullname(v_layer), v_layer, v_cage, true, v_cage, l.assetserialno, l.assetmodelid, l.assettypeid,
-                    l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp, v_orderno);
+                    l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp, v_orderno,
+                    dbo.fn_CurrentDBUserID(), dbo.fn_CurrentUserInitials(), dbo.stocklocation_addedtext()); -- who moved it and when
         END IF;
         UPDATE dbo.asset a SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
             isinstock = v_instock, isstocklayer = v_layer IS NOT NULL, isallinstock = v_instock,

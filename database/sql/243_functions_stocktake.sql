@@ -87,9 +87,9 @@ BEGIN
         RAISE EXCEPTION '*Stock Location % does not exist', $1;
     END IF;
     INSERT INTO dbo.stocktakeitem (stocktakestocklocationid, stocktakeid, stocklocationname, stocktakeitemstatusid, isstockcage,
-            ishandlingunit, isdispatchpallet, isnotdeliverypallet)
+            ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname)
     SELECT usp_SaveStocktakeStockLocation_StockLocation.stocktakestocklocationid, $2, i.stocklocationname, 6, i.stocklocationtypeid = 3,
-           i.stocklocationtypeid = 7, i.stocklocationtypeid = 8, i.stocklocationtypeid <> 2
+           i.stocklocationtypeid = 7, i.stocklocationtypeid = 8, i.stocklocationtypeid <> 2, dbo.stocklocation_fullname($1)
     FROM dbo.stocklocation i WHERE i.parentstocklocationid = $1 AND i.stocklocationtypeid IN (2, 3, 7, 8);
     PERFORM dbo.usp_ProcessStocktake_CalcTotals($2);
 END $$;
@@ -177,7 +177,8 @@ BEGIN
         isnotdeliverypallet = s.stocklocationtypeid <> 2, stockcagestocklocationid = CASE WHEN s.stocklocationtypeid = 3 THEN s.stocklocationid END,
         handlingunitstocklocationid = CASE WHEN s.stocklocationtypeid = 7 THEN s.stocklocationid END,
         addeddatetime = localtimestamp, canbedeleted = true,
-        addedbyuserinitials = dbo.fn_CurrentUserInitials()
+        addedbyuserinitials = dbo.fn_CurrentUserInitials(),
+        expectedstocklocationstocklocationfullname = coalesce(i.expectedstocklocationstocklocationfullname, dbo.stocklocation_fullname(s.parentstocklocationid))
     WHERE i.stocktakeitemid = usp_SaveStocktakeItem.stocktakeitemid;
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
 END $$;

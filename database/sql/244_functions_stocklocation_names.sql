@@ -43,10 +43,10 @@ RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
            t."hasnomanufactureyear",
            t."criticalfailurecategoryid",
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."instockhandlingunitstocklocationname",
+           coalesce(t."instockhandlingunitstocklocationname", CASE WHEN p.stocklocationtypeid = 7 THEN p.stocklocationname END),
            t."instockstockcagestocklocationid",
            t."instockstocklocationstocklocationid",
-           dbo.stocklocation_fullname(t."instockstocklocationstocklocationid"),
+           dbo.stocklocation_fullname(coalesce(t."instockstocklocationstocklocationid", CASE WHEN p.stocklocationtypeid = 7 THEN p.parentstocklocationid ELSE p.stocklocationid END)),
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
            t."filterassetmatchtypeid",
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
@@ -63,7 +63,9 @@ RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
            t."modelgroupid",
            t."workflowtypeid",
            (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid")
-    FROM dbo."asset" t
+    FROM dbo."asset" t -- where its cage stands: a handling unit, or a place
+    LEFT JOIN dbo.stocklocation c ON c.stocklocationid = t.stockcagestocklocationid AND t.isinstock
+    LEFT JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
     WHERE ($1 IS NULL OR t."assetmodelid" = $1)
       AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
       AND ($3 IS NULL OR t."assettypeid" = $3)

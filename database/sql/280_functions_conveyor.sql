@@ -176,6 +176,7 @@ BEGIN
         UPDATE dbo.SalesOrderLine l SET IsConveyor = true, CheckedInDateTime = localtimestamp, WebUID = r.WebUID,
             ConveyorStockLocationName = 'Lane ' || coalesce(v_lane, '?')
         WHERE l.SalesOrderLineID = v_lineid;
+        PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderlineid => v_lineid); -- its status, order no and arrival date, as the check-in screen's totals
     END IF;
 
     IF v_error IS NOT NULL THEN

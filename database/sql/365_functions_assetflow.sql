@@ -184,11 +184,11 @@ RETURNS SETOF dbo."usp_getsalesorderline_moreworkreq_row" LANGUAGE sql STABLE AS
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."filterassetmatchtypeid",
            t."filterassetstatusid",
-           t."instockhandlingunitstocklocationname",
+           coalesce(t."instockhandlingunitstocklocationname", CASE WHEN p.stocklocationtypeid = 7 THEN p.stocklocationname END),
            t."instockstocklocationname",
-           t."instockstocklocationno",
+           coalesce(t."instockstocklocationno", (SELECT x."stocklocationno" FROM dbo."stocklocation" x WHERE x."stocklocationid" = t."stocklayerstocklocationid")),
            t."instockstocklocationstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."instockstocklocationstocklocationid"),
+           dbo.stocklocation_fullname(coalesce(t."instockstocklocationstocklocationid", CASE WHEN p.stocklocationtypeid = 7 THEN p.parentstocklocationid ELSE p.stocklocationid END)),
            t."locationid",
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
            t."manufacturerid",
@@ -203,7 +203,9 @@ RETURNS SETOF dbo."usp_getsalesorderline_moreworkreq_row" LANGUAGE sql STABLE AS
            (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
            t."servicecontractid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
-    FROM dbo."salesorderline" t
+    FROM dbo."salesorderline" t -- where its cage stands: a handling unit, or a place (as the Assets list, 244)
+    LEFT JOIN dbo.stocklocation c ON c.stocklocationid = t.stockcagestocklocationid AND t.isinstock
+    LEFT JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
     WHERE t."checkedindate" IS NOT NULL AND t."dispatcheddate" IS NULL AND t."destroyeddate" IS NULL
       AND t."moreworkreqynanswerid" = (SELECT y."ynanswerid" FROM dbo."ynanswer" y WHERE y."ynanswername" = 'Yes')
       AND ($1 IS NULL OR t."assetmodelid" = $1)

@@ -153,7 +153,7 @@ RETURNS SETOF dbo.usp_getsalesorderline_reportlist_row LANGUAGE sql STABLE AS $$
            x.visualtest = 'Critical Fail', x.visualtest = 'Fail', x.visualtest = 'Pass', x.visualtest = 'Pass After Repair',
            x.noofcaps, x.servicecontractid, x.processingcompletedate, x.actualdeliverydatetime::date, NULL::text, NULL::text, NULL::text,
            x.dispatchtoclientname, x.dispatchtofulladdress, x.lastprocesseddate, x.manufacturername, x.servicetypename, x.outcome,
-           NULL::text, x.servicetypeid, x.hasprocessingcomplete, x.criticalfailnotes,
+           NULL::text, x.servicetypeid, x.hasprocessingcomplete AND x.criticalfailurecategoryname IS NULL, x.criticalfailnotes,
            x.functionaltest IS NOT NULL, x.loadtest IS NOT NULL, x.packing IS NOT NULL, x.visualtest IS NOT NULL, x.cleaningcheck IS NOT NULL,
            x.cleaningcheck = 'Critical Fail', x.cleaningcheck = 'Fail', x.cleaningcheck = 'Pass', x.cleaningcheck = 'Pass After Repair',
            x.hascheckinphoto, x.criticalfailurecategoryname, x.isinstock AND NOT x.isinstorage, NULL::text, NULL::text, x.handlingunitname,
@@ -280,7 +280,7 @@ RETURNS SETOF dbo.usp_getsalesorderline_processinglist_row LANGUAGE sql STABLE A
            x.packing = 'Critical Fail', x.packing = 'Fail', x.packing = 'Pass', x.packing = 'Pass After Repair',
            x.visualtest = 'Critical Fail', x.visualtest = 'Fail', x.visualtest = 'Pass', x.visualtest = 'Pass After Repair',
            concat_ws(' ', x.outcome, x.stage), x.processingcompletedate, NULL::text, NULL::text, NULL::text, x.servicetypeid,
-           x.servicetypename, x.hasprocessingcomplete, x.functionaltest IS NOT NULL, x.loadtest IS NOT NULL, x.packing IS NOT NULL,
+           x.servicetypename, x.hasprocessingcomplete AND x.criticalfailurecategoryname IS NULL, x.functionaltest IS NOT NULL, x.loadtest IS NOT NULL, x.packing IS NOT NULL,
            x.visualtest IS NOT NULL, x.cleaningcheck IS NOT NULL, x.cleaningcheck = 'Critical Fail', x.cleaningcheck = 'Fail',
            x.cleaningcheck = 'Pass', x.cleaningcheck = 'Pass After Repair', x.criticalfailurecategoryname, NULL::text, NULL::text,
            x.handlingunitname, x.stockcagename, x.stocklayername
