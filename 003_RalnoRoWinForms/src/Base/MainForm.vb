@@ -480,7 +480,7 @@ Namespace Base
                     ' The exception may have been thrown while change events were ignored, so this
                     ' is reset before anything else runs.
                     ScreenDock.IgnoreChangedEvent = False
-                    configuration.SetAbortAndClose(objException)
+                    If configuration IsNot Nothing Then configuration.SetAbortAndClose(objException)
 
                     ' If the failed screen's dialog is on top of the stack, it is popped so
                     ' CurrentDialog does not keep pointing at it.
@@ -763,11 +763,16 @@ Namespace Base
         End Sub
 
         ''' <summary>
-        ''' Drops the active screen's cache entry without closing or disposing it, so a later
-        ''' OpenScreen no longer finds it in the cache.
+        ''' Closes the active screen and drops it from the cache, so the next OpenScreen builds it afresh.
         ''' </summary>
         Public Sub ExpireNextView()
-            If ScreenDock.ActiveWindow IsNot Nothing Then _reusableScreenList.Remove(ScreenDock.ActiveWindow.Name)
+            If ScreenDock.ActiveWindow Is Nothing Then Exit Sub
+
+            Dim key As String = ScreenDock.ActiveWindow.Name
+
+            CloseScreen(_reusableScreenList(key))
+            _reusableScreenList(key).Dispose()
+            _reusableScreenList.Remove(key)
         End Sub
 
 #End Region
