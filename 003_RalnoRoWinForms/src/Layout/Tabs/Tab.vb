@@ -65,11 +65,16 @@ Namespace Layout.Tabs
         Public Sub ApplyFullAccess() Implements IPermissionable.ApplyFullAccess
             IsReadOnly = False
             Strip?.ShowTab(Me)
+            If Window IsNot Nothing Then Window.TabStripItem.Enabled = True
         End Sub
 
+        ''' <summary>A tab locked by its screen while another tab is dirty (the modal layer) cannot be
+        ''' clicked, as MainForm.SetNonActiveWindows does for screen windows; read-only for any other
+        ''' reason it can still be shown.</summary>
         Public Sub ApplyReadOnly() Implements IPermissionable.ApplyReadOnly
             IsReadOnly = True
             Strip?.ShowTab(Me)
+            If Window IsNot Nothing Then Window.TabStripItem.Enabled = Not ControlPermissionHelper.IsModal
         End Sub
 
         Public Sub ApplyAccessDenied() Implements IPermissionable.ApplyAccessDenied
