@@ -200,7 +200,7 @@ Public Class BusinessLogic
                 ' chosen.
                 .MainSaveButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Edit
             Else
-                .MainSaveButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.None
+                .MainSaveButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Disabled
             End If
 
             ' CANCEL BUTTON

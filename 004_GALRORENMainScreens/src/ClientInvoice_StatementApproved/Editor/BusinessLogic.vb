@@ -248,7 +248,7 @@ Public Class BusinessLogic
       If dirty AndAlso _isValid <> False Then
         .MainSaveButton.ControlPermissions.ModalPermissionType = PermissionType.EDIT
       Else
-        .MainSaveButton.ControlPermissions.ModalPermissionType = PermissionType.DATAENTRYREQUIRED
+        .MainSaveButton.ControlPermissions.ModalPermissionType = PermissionType.Disabled
       End If
 
       If Not dirty Then
