@@ -147,6 +147,8 @@ Public Class DataBinder
         FILTER_PANEL_DATA.UserRoleID_CACHEITEM.Data,
         DAL.Silos.DBUserRole.Fields.USERROLEID,
         DAL.Silos.DBUserRole.Fields.USERROLENAME)
+      ' Opened from User Roles' "Users >>", the list shows that role's users.
+      If Not _cfg.IsInitialised AndAlso _cfg.SpawnParameters.HasSpawnCallValue Then .UserRoleIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.UserRoleID
 
       WFSV.IsSuppressEvents = False
 

@@ -137,8 +137,9 @@ Namespace DBUserRole.List
                         Grid_GridChanged(.Grid, .Grid.CurrentRow)
 
                     Case "GRID_VIEWDBUSERBUTTON"
-                        ' "Users >>" opens the users of the role (the DBUser list), which is not in
-                        ' the build yet, so the button does nothing for now.
+                        ' "Users >>" opens the users of the role (the DBUser list).
+                        App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.DBUser.List.Configuration), New GALROREN.Main.Screens.DBUser.List.SpawnParameters With {
+                                                .UserRoleID = row.Value(Fields.Grid_Columns.UserRoleID)}, False)
 
                 End Select
             End With
@@ -162,8 +163,8 @@ Namespace DBUserRole.List
         End Sub
 
         Friend Sub Grid_RowDoubleClick(sender As Object, row As GridRow)
-            ' Like "Users >>", a double click is meant to open the role's users (DBUser list, not
-            ' in the build yet).
+            ' Like "Users >>", a double click opens the role's users (DBUser list).
+            Grid_ButtonClick(sender, "GRID_VIEWDBUSERBUTTON", row)
         End Sub
 
 #End Region
