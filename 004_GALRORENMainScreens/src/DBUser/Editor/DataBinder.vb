@@ -107,7 +107,9 @@ Namespace DBUser.Editor
         If .DBUserID.HasValue Then .UserNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Silos.DBUser.Fields.USERNAME)
         ' The role list must be bound before the lines below. For a new user they read the
         ' selected role to take its defaults.
-        SCREENDATA.UserRoleIDComboBox_CACHEITEM = APSV.DataLayer.DBUserRole.Get(True, Nothing, True)
+        ' Admin roles are left out, but an admin user's own role is offered.
+        Dim isAdminUser As Boolean = .DBUserID.HasValue AndAlso CType(APSV.DataLayer.DBUserRole.Get(False, SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Silos.DBUser.Fields.USERROLEID)), Framework.CacheItem).GetSingleValue(Of Boolean)(Silos.DBUserRole.Fields.ISADMIN)
+        SCREENDATA.UserRoleIDComboBox_CACHEITEM = APSV.DataLayer.DBUserRole.Get(True, Nothing, Not isAdminUser)
         If Not SCREENDATA.UserRoleIDComboBox_CACHEITEM.Success Then Throw New Structures.ScreenDataException(SCREENDATA.UserRoleIDComboBox_CACHEITEM, False)
         .UserRoleIDComboBox.Initialize(SCREENDATA.UserRoleIDComboBox_CACHEITEM.Data, Silos.DBUserRole.Fields.USERROLEID, Silos.DBUserRole.Fields.USERROLENAME)
         If .DBUserID.HasValue Then .UserRoleIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Silos.DBUser.Fields.USERROLEID)
