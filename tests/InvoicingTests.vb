@@ -209,6 +209,37 @@ Public Class InvoicingScreensTests
     Assert.Equal("Manual statement client", Ui.OnUI(_form, Function() CStr(details.ClientNameTextBox.Value)))
   End Sub
 
+  ''' <summary>Add Invoice Group Invoice(s) with a client but no group, and Statement Approval with a method and notes but
+  ''' no approver: Save stays disabled until the input is complete.</summary>
+  <Fact>
+  Public Sub InvoiceGroupAndStatementApprovalHoldSaveUntilTheInputIsComplete()
+    Dim clientId = CInt(Scalar(_db, "INSERT INTO dbo.Client (ClientName, IsActive) VALUES ('Group invoice client', true) RETURNING ClientID"))
+    GALROREN.Common.Helpers.APSV.DataLayer.ExpireAllCache()
+    Dim list = Ui.OpenScreen(Of GALROREN.Main.Screens.ClientInvoice.List.Fields)(_form, Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.ClientInvoice.List.Configuration), New GALROREN.Main.Screens.ClientInvoice.List.SpawnParameters, False))
+    Dim dialog = Ui.OpenDialog(Of GALROREN.Main.Screens.ClientInvoice_ClientInvoiceGroup.Editor.Fields)(_form, Sub() list.AddClientInvoice_ClientInvoiceGroupButton.ButtonControl.PerformClick())
+    Dim group = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.ClientInvoice_ClientInvoiceGroup.Editor.Fields)
+    Dim isGroupSaveEnabled = Ui.OnUI(dialog, Function()
+                                               group.ClientIDComboBox.SelectedValue = clientId
+                                               Return CType(group.MainSaveButton.ButtonControl, System.Windows.Forms.Control).Enabled
+                                             End Function)
+    dialog.BeginInvoke(New Action(Sub() group.MainCancelButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "the group dialog to close")
+    Assert.False(isGroupSaveEnabled)
+
+    Dim statementId = CInt(GALROREN.Common.Helpers.APSV.DataLayer.ClientInvoice_AddManual.Execute(clientId).ReturnValue)
+    dialog = Ui.OpenDialog(Of GALROREN.Main.Screens.ClientInvoice_StatementApproved.Editor.Fields)(_form, Sub() RalnoRo.WinForms.Base.App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.ClientInvoice_StatementApproved.Editor.Configuration),
+                                                                                                      New GALROREN.Main.Screens.ClientInvoice_StatementApproved.Editor.SpawnParameters With {.ClientInvoiceID = statementId}))
+    Dim approval = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.ClientInvoice_StatementApproved.Editor.Fields)
+    Dim isApprovalSaveEnabled = Ui.OnUI(dialog, Function()
+                                                  approval.ApprovalMethodIDComboBox.SelectedValue = 2
+                                                  approval.ApprovalNotesTextBox.Value = "Approved by phone"
+                                                  Return CType(approval.MainSaveButton.ButtonControl, System.Windows.Forms.Control).Enabled
+                                                End Function)
+    dialog.BeginInvoke(New Action(Sub() approval.MainCancelButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "the approval dialog to close")
+    Assert.False(isApprovalSaveEnabled)
+  End Sub
+
   ''' <summary>The activity breakdown of a Gas Regulator row of the Domestic Regulator model (the model the Gas Regulator
   ''' check-in gives) opens filtered by that model.</summary>
   <Fact>

@@ -143,6 +143,38 @@ Public Class SecurityScreensTests
     Assert.True(user.Success AndAlso user.IsSingleRow, user.ExtendedErrorMessage)
   End Sub
 
+  ''' <summary>The User editor of an Admin user shows the user's own role, so its required role is filled.</summary>
+  <Fact>
+  Public Sub UsersEditorOfAnAdminUserShowsItsOwnRole()
+    Dim user = APSV.DataLayer.DBUser_ByUserName.Get($"GALROREN_{DatabaseFixture.User}").Data.Rows(0)
+    Dim roleID = user.Field(Of Integer)(GALROREN.Common.DAL.Silos.DBUser_ByUserName.Fields.USERROLEID)
+    Assert.True(APSV.DataLayer.DBUserRole.Get(False, roleID).GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.DBUserRole.Fields.ISADMIN))
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.DBUser.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.DBUser.Editor.Configuration), New GALROREN.Main.Screens.DBUser.Editor.SpawnParameters With {
+                                                                          .DBUserID = user.Field(Of Integer)(GALROREN.Common.DAL.Silos.DBUser_ByUserName.Fields.DBUSERID)}))
+    Dim dialog = App.MainForm.CurrentDialog
+    Assert.Equal(roleID, OnUI(dialog, Function() fields.UserRoleIDComboBox.SelectedValue))
+    Press(dialog, fields.MainCancelButton)
+  End Sub
+
+  ''' <summary>User Roles: "Users &gt;&gt;" on a role's row opens Users listing that role's users.</summary>
+  <Fact>
+  Public Sub UserRolesUsersButtonOpensTheUsersOfThatRole()
+    Dim roleID = APSV.DataLayer.DBUserRole.Get().Data.AsEnumerable().First(Function(r) r.Field(Of String)("USERROLENAME") = "Operative").Field(Of Integer)("USERROLEID")
+    Dim name = "role" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Assert.True(APSV.DataLayer.DBUser.Save(Nothing, "Role User", name & "@localhost", True, Nothing, "RU", name, roleID, False, Nothing, Nothing, False, False, Nothing, False, False).Success)
+    Dim roles = OpenScreen(Of GALROREN.Main.Screens.DBUserRole.List.Fields)("DBUserRole_List").Grid
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() roles.Data IsNot Nothing), "the user roles")
+    Dim users = Ui.OpenScreen(Of GALROREN.Main.Screens.DBUser.List.Fields)(_form, Sub()
+                                                                                   Dim view = Descendants(roles).OfType(Of DataGridView)().First()
+                                                                                   Dim row = view.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(GALROREN.Common.DAL.Silos.DBUserRole.Fields.USERROLENAME).Value) = "Operative")
+                                                                                   GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New DataGridViewCellEventArgs(view.Columns("GRID_VIEWDBUSERBUTTON").Index, row.Index)})
+                                                                                 End Sub)
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() users.Grid.Data IsNot Nothing AndAlso users.Grid.Data.Rows.Count > 0), "the role's users")
+    Assert.Equal(roleID, OnUI(_form, Function() users.UserRoleIDFilterComboBox.SelectedValue))
+    Assert.Contains(name, OnUI(_form, Function() users.Grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.DBUser_List.Fields.USERNAME)).ToList()))
+    Assert.All(OnUI(_form, Function() users.Grid.Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(GALROREN.Common.DAL.Silos.DBUser_List.Fields.USERROLEID)).ToList()), Sub(id) Assert.Equal(roleID, id))
+  End Sub
+
   <Fact>
   Public Sub RemoteServerEditorSavesAnEditedServerThatTheListShows()
     Dim display = "Mail " & Guid.NewGuid().ToString("N").Substring(0, 6)
@@ -358,7 +390,7 @@ Public Class SecurityScreensTests
                  End Function)
   End Sub
 
-  Private Shared Iterator Function AllItems(items As IEnumerable) As IEnumerable(Of RadMenuItem)
+  Friend Shared Iterator Function AllItems(items As IEnumerable) As IEnumerable(Of RadMenuItem)
     For Each item In items.OfType(Of RadMenuItem)()
       Yield item
       For Each child In AllItems(item.Items)

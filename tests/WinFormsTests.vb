@@ -231,3 +231,56 @@ Public Class WinFormsTests
     End Sub
 
 End Class
+
+''' <summary>
+''' 003's MainForm and screen tabs in the logged-in program's window (LoggedInWindow of SecurityScreensTests), driven
+''' from its menus as a user drives them.
+''' </summary>
+<Collection("database")>
+Public Class WinFormsScreenTests
+    Implements IClassFixture(Of LoggedInWindow)
+
+    Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+
+    Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+        window.LogIn(db)
+        _form = window.Form
+    End Sub
+
+    Private Sub ClickMenuItem(name As String)
+        Descendants(_form.TopMenu).OfType(Of Telerik.WinControls.UI.RadMenu)().SelectMany(Function(m) SecurityScreensTests.AllItems(m.Items)).First(Function(i) i.Name = name).PerformClick()
+    End Sub
+
+    ''' <summary>Tools > Cache > Redraw Next View on Users, then Security > Users again: the screen is built afresh.</summary>
+    <Fact>
+    Public Sub RedrawNextViewBuildsTheScreenAfreshWhenItIsOpenedAgain()
+        Dim first = OpenScreen(Of GALROREN.Main.Screens.DBUser.List.Fields)(_form, Sub() ClickMenuItem("DBUser_List"))
+        _form.Invoke(Sub() ClickMenuItem("RedrawNextView"))
+        Dim second = OpenScreen(Of GALROREN.Main.Screens.DBUser.List.Fields)(_form, Sub() ClickMenuItem("DBUser_List"))
+        Assert.NotSame(first, second)
+    End Sub
+
+    ''' <summary>Client Report Text with typing not yet saved: a click on another tab is refused and the typing stays;
+    ''' after Cancel the tab opens.</summary>
+    <Fact>
+    Public Sub TabLockedWhileAnotherTabIsDirtyRefusesTheClick()
+        Dim screen = OpenScreen(Of GALROREN.Main.Screens.Config_ReportText.Details.Fields)(_form, Sub() ClickMenuItem("Config_ReportText_Details"))
+        Dim clickTriage = Function() OnUI(_form, Function()
+                                                     Dim tabs = Descendants(screen.Tabs.TabDock).OfType(Of System.Windows.Forms.TabControl)().First()
+                                                     tabs.SelectedTab = tabs.TabPages.Cast(Of System.Windows.Forms.TabPage)().First(Function(p) p.Text = "Triage")
+                                                     Return screen.Tabs.SelectedTab
+                                                 End Function)
+        OnUI(_form, Function()
+                        screen.ReportAddressTextTextBox.Value = "typed, not saved"
+                        Return True
+                    End Function)
+        Assert.Equal("Main", clickTriage())
+        Assert.Equal("typed, not saved", OnUI(_form, Function() CStr(screen.ReportAddressTextTextBox.Value)))
+        OnUI(_form, Function()
+                        screen.MainCancelButton.ButtonControl.PerformClick()
+                        Return True
+                    End Function)
+        Assert.Equal("Triage", clickTriage())
+    End Sub
+
+End Class
