@@ -85,8 +85,10 @@ Public Class ConveyorTests
     Next
     Assert.Contains("""conveyorModeName"": ""Check In""", CStr(fields.ConveyorModeResponseTextBox.Value))
 
-    ' A check-in puts the asset on the conveyor, on that pallet and its order, and is listed with its lane among the API calls.
+    ' A check-in puts the asset on the conveyor, on that pallet and its order, and is listed with its lane among the API calls;
+    ' the order's expected line keeps the asset type the call does not send.
     Dim serial = "CNV" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    RunSql(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, AssetTypeID) VALUES (@p0, @p1, 1)", order, serial)
     logic.AssetCheckIn_ClearButton_Click(Nothing, Nothing)
     fields.AssetSerialNoTextBox.Value = serial
     logic.AssetCheckIn_PostButton_Click(Nothing, Nothing)
@@ -96,6 +98,7 @@ Public Class ConveyorTests
     Dim onConveyor = _dal.SalesOrderLine_ConveyorList.Get().Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
     Assert.Equal(pallet, onConveyor.Field(Of String)("DeliveryPalletStockLocationName"))
     Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("ConsignmentClientName"))
+    Assert.Equal(1, CInt(RunSql(_db, "SELECT AssetTypeID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial)))
 
     ' Re-sorting in check-in mode, or an unknown serial number, gets the service's refusal.
     logic.ConveyorLane_ByAssetSerialNo_ClearButton_Click(Nothing, Nothing)

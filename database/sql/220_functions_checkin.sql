@@ -3,7 +3,8 @@
 -- the one given (AssetID), else the asset of that serial number, else a new one; the consignment order's
 -- line for it is created (SalesOrderLineID NULL/0, returned through the InputOutput parameter) or updated.
 -- The line records who checked in (ProcessedByUID), what and where (delivery pallet, stock cage and layer names), the
--- asset takes the order's consignment client and, from an order's pending statuses, Checked In. 210_functions_silos.sql leaves this procedure to this file.
+-- asset takes the order's consignment client and, from an order's pending statuses, Checked In; an expected line keeps the
+-- type, model, manufacturer and contract a call leaves out (the conveyor's). 210_functions_silos.sql leaves this procedure to this file.
 
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CheckIn(AssetID integer DEFAULT NULL, SalesOrderID integer DEFAULT NULL,
         AssetModelID integer DEFAULT NULL, AssetSerialNo text DEFAULT NULL, AssetTypeID integer DEFAULT NULL,
@@ -59,10 +60,11 @@ BEGIN
         RETURNING l.SalesOrderLineID INTO usp_ProcessSalesOrderLine_CheckIn.SalesOrderLineID;
     END IF;
     UPDATE dbo.SalesOrderLine AS l SET SalesOrderID = coalesce($2, l.SalesOrderID), AssetID = v_assetid,
-        AssetSerialNo = btrim($4), AssetModelID = $3, AssetTypeID = $5, ManufacturerID = $8, ManufactureYear = $9,
+        AssetSerialNo = btrim($4), AssetModelID = coalesce($3, l.AssetModelID), AssetTypeID = coalesce($5, l.AssetTypeID),
+        ManufacturerID = coalesce($8, l.ManufacturerID), ManufactureYear = $9,
         BadgeClientID = $10, LabelClientID = $11, NoOfCaps = $12, DeliveryPalletStockLocationID = $14,
         StockCageStockLocationName = $15, StockLayerStockLocationName = $16, FileRefID = $17,
-        IsCheckInPhotoReq = coalesce($18, false), ServiceContractID = $19, AssetCheckInID = $20, DuplicateText = $22,
+        IsCheckInPhotoReq = coalesce($18, false), ServiceContractID = coalesce($19, l.ServiceContractID), AssetCheckInID = $20, DuplicateText = $22,
         CheckedInDate = coalesce(l.CheckedInDate, current_date), ProcessedByUID = coalesce(l.ProcessedByUID, dbo.fn_CurrentDBUserID()),
         ConsignmentClientID = coalesce(v_clientid, l.ConsignmentClientID), CheckedInDateTime = coalesce(l.CheckedInDateTime, localtimestamp),
         AssetMatchTypeID = coalesce(l.AssetMatchTypeID, CASE WHEN NOT v_isnew THEN 1 WHEN v_match.AssetMatchTypeID = 4 THEN 4 ELSE 2 END) -- a line made here: Additional or Foreign Asset
