@@ -4588,19 +4588,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_additionalasset_reportlist_row" LANGUAG
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_AssetSerialNo
-CREATE FUNCTION dbo."usp_processsalesorderline_assetserialno"("assetid" integer DEFAULT NULL, "newassetserialno" text DEFAULT NULL, INOUT "salesorderlineid" integer DEFAULT NULL, "isignoreisinstock" boolean DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."salesorderline" AS t ("assetid") VALUES ($1) RETURNING t."salesorderlineid" INTO "usp_processsalesorderline_assetserialno"."salesorderlineid";
-    ELSE
-        UPDATE dbo."salesorderline" AS t SET "assetid" = coalesce($1, t."assetid") WHERE t."salesorderlineid" = $3;
-    END IF;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_AssetSerialNo', "usp_processsalesorderline_assetserialno"."salesorderlineid", '@AssetID=' || coalesce($1::text, 'NULL') || ', ' || '@NewAssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($3::text, 'NULL') || ', ' || '@IsIgnoreIsInStock=' || coalesce($4::text, 'NULL'));
-END $$;
-
 -- Silos/SalesOrderLine_AssetSerialNoList
 CREATE TYPE dbo."usp_getsalesorderline_assetserialnolist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "hasassetid" integer, "manufacturername" text, "manufactureyear" integer, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "ownerclientname" text, "salesorderid" integer, "salesorderno" integer, "salesorderlineid" integer, "originalservicecontractfullname" text, "servicecontractfullname" text, "checkedindate" date, "suggestedownerclientname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_assetserialnolist"("assetserialno" text DEFAULT NULL)

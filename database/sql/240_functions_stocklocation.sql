@@ -125,7 +125,7 @@ BEGIN
     END IF;
 END $$;
 
--- Check-in's new cage for an asset that no suggested cage fits: the cage takes the asset's attributes.
+-- Check-in's new cage for an asset that no suggested cage fits: the cage takes the asset's attributes and status.
 CREATE FUNCTION dbo.usp_ProcessStockLocation_GenerateStockCage(assetid integer DEFAULT NULL, assetmatchtypeid integer DEFAULT NULL,
         assetmodelid integer DEFAULT NULL, assettypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL,
         hascheckinphoto boolean DEFAULT NULL, layercount integer DEFAULT NULL, locationid integer DEFAULT NULL,
@@ -138,7 +138,9 @@ BEGIN
     UPDATE dbo.stocklocation s SET assetmatchtypeid = $2, stockcageassetmodelid = $3, assetmodelid = $3, assettypeid = $4,
         consignmentclientid = $5, hascheckinphoto = coalesce($6, false), salesorderid = $10, stockcageservicecontractid = $11,
         servicecontractid = $11, stockcageownerclientid = $12, ownerclientid = $12, stockcagereturnreasonid = $13,
-        returnreasonid = $13, isinternal = false, isnotinternal = true
+        returnreasonid = $13, isinternal = false, isnotinternal = true,
+        stockcageassetstatusid = CASE WHEN $11 IS NULL THEN 26 WHEN NOT coalesce($6, false) AND EXISTS (SELECT 1 FROM dbo.servicecontract c
+            WHERE c.servicecontractid = $11 AND c.ischeckinphotoreq) THEN 24 ELSE 9 END -- the status check-in gives its asset (220)
     WHERE s.stocklocationid = v_id;
 END $$;
 
@@ -495,7 +497,7 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcage_row" LANGUAGE sql STABLE AS $$
     SELECT t."layercount",
            t."locationid",
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."stockcageassettypename",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
            t."stockcageservicecontractid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
            t."stocklocationid",
@@ -558,7 +560,7 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagebyhandlingunitlist_row" LANGUAG
            t."layercount",
            (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
            (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
-           t."stockcageassettypename",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
@@ -587,7 +589,7 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE A
            (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."stockcageassetmodelid"),
            t."stockcageassetstatusid",
            (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"),
-           t."stockcageassettypename",
+           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
            t."stockcageservicecontractid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."stockcageservicecontractid"),
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),

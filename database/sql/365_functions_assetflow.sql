@@ -253,7 +253,8 @@ RETURNS SETOF dbo."usp_getmovement_assetlist_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Asset Details (Silos/Asset_Editor): the asset with the handling unit and warehouse place its cage stands in, by
--- their stock location names.
+-- their stock location names; locked for destruction while a line of it is on a certificate of destruction, and off the
+-- conveyor unless it is on it.
 CREATE TYPE dbo."usp_getasset_editor_row" AS ("assetfullname" text, "assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assetstoragecount" integer, "badgeclientid" integer, "compositedeliverydate" date, "consignmentclientname" text, "labelclientid" integer, "locationname" text, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "salesorderlinecount" integer, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "stockcagestocklocationid" integer, "assetmatchtypetrafficlightid" integer, "movementcount" integer, "isdestructionapproved" boolean, "servicecontractid" integer, "handlingunitstocklocationid" integer, "handlingunitstocklocationname" text, "isinhandlingunit" boolean, "stocklocationstocklocationname" text, "isdestroyed" boolean, "isdestructionlocked" boolean, "ownerclientname" text, "assettypename" text, "assettypeid" integer, "hasmoduleserialno" boolean, "dispatchpalletstocklocationid" integer, "conveyorstocklocationname" text, "dispatchlayerstocklocationfullname" text, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text, "isallinstock" boolean, "trafficlightid" integer, "hasdispatchedsalesorderline" boolean, "modelgroupname" text, "suggestedownerclientname" text, "workflowtypename" text, "workflowtypetrafficlightid" integer, "isconveyor" boolean, "isnotconveyor" boolean);
 CREATE FUNCTION dbo."usp_getasset_editor"("assetid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getasset_editor_row" LANGUAGE sql STABLE AS $$
@@ -290,7 +291,7 @@ RETURNS SETOF dbo."usp_getasset_editor_row" LANGUAGE sql STABLE AS $$
             JOIN dbo."stocklocation" w ON w."stocklocationid" = CASE WHEN h."stocklocationtypeid" = 1 THEN h."stocklocationid" ELSE h."parentstocklocationid" END
             WHERE k."stocklocationid" = t."stockcagestocklocationid" AND w."stocklocationtypeid" = 1),
            t."isdestroyed",
-           t."isdestructionlocked",
+           EXISTS (SELECT 1 FROM dbo."salesorderline" x WHERE x."assetid" = t."assetid" AND x."destructioncertificateid" IS NOT NULL),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
            (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
            t."assettypeid",
@@ -308,7 +309,7 @@ RETURNS SETOF dbo."usp_getasset_editor_row" LANGUAGE sql STABLE AS $$
            (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
            t."workflowtypetrafficlightid",
            t."isconveyor",
-           t."isnotconveyor"
+           NOT t."isconveyor"
     FROM dbo."asset" t
     WHERE ($1 IS NULL OR t."assetid" = $1)
     ORDER BY t."assetid"

@@ -109,7 +109,8 @@ ContinueOK:
         Public Function Main_IsValid() As Boolean
             Dim f = _cfg.Fields
             ' The one stock cage and layer flag requires both location names. For the check-in
-            ' photo, only an undetermined check box fails here; unchecked counts as answered. A
+            ' photo, only an undetermined check box fails here (and never when the order mode waives
+            ' photos); unchecked counts as answered. A
             ' ticked duplicate check-in always needs its text.
             If f.AssetSerialNoTextBox.Value Is Nothing OrElse Not f.AssetTypeIDComboBox.SelectedValue.HasValue _
                 OrElse (f.IsBadgeClientReq = True AndAlso Not f.BadgeClientIDComboBox.SelectedValue.HasValue) _
@@ -126,7 +127,7 @@ ContinueOK:
                 OrElse (f.IsSIMRecoveredReq = True AndAlso Not f.SIMRecoveredYNAnswerIDComboBox.SelectedValue.HasValue) _
                 OrElse (f.IsStockCageAndLayerReq = True AndAlso f.StockCageStockLocationNameTextBox.Value Is Nothing) _
                 OrElse (f.IsStockCageAndLayerReq = True AndAlso f.StockLayerStockLocationNameTextBox.Value Is Nothing) _
-                OrElse (f.IsCheckInPhotoReq = True AndAlso Not f.HasCheckInPhotoCheckBox.IsChecked.HasValue) _
+                OrElse (f.IsCheckInPhotoReq = True AndAlso f.SalesOrderMode_IsNotCheckInPhotoReq <> True AndAlso Not f.HasCheckInPhotoCheckBox.IsChecked.HasValue) _
                 OrElse (f.IsAssetModelReq = True AndAlso Not f.AssetModelIDComboBox.SelectedValue.HasValue) Then _
                 Return False
             Return True
@@ -169,7 +170,8 @@ ContinueOK:
                 ' The arguments are positional and mostly Boolean. Their order must match the
                 ' State constructor, because swapping two of them still compiles but changes
                 ' behaviour. The long OrElse argument is True when any required detail is missing.
-                ' Unlike Main_IsValid, it also counts a required photo whose box is unchecked. The
+                ' Unlike Main_IsValid, it also counts a required photo whose box is unchecked, unless
+                ' the order mode waives photos (Check In Photo: OFF). The
                 ' last argument is True when no SIM answer is chosen or the chosen answer is No.
                 Return New State(
                     Not .SalesOrderLineID.HasValue,
@@ -204,7 +206,7 @@ ContinueOK:
                         (ExactMatch(.IsManufacturerReq, True) AndAlso Not .ManufacturerIDComboBox.SelectedValue.HasValue) OrElse
                         (ExactMatch(.IsNoOfCapsReq, True) AndAlso .NoOfCapsTextBox.Value Is Nothing) OrElse
                         (ExactMatch(.IsManufacturerSerialNoReq, True) AndAlso .ManufacturerSerialNoTextBox.Value Is Nothing) OrElse
-                        If(ExactMatch(.IsCheckInPhotoReq, True), ExactMatch(.HasCheckInPhotoCheckBox.IsChecked, False), False),
+                        If(ExactMatch(.IsCheckInPhotoReq, True) AndAlso Not ExactMatch(.SalesOrderMode_IsNotCheckInPhotoReq, True), ExactMatch(.HasCheckInPhotoCheckBox.IsChecked, False), False),
                     ExactMatch(.IsSIMRecoveredReq, False),
                     ExactMatch(.IsStockCageAndLayerReq, False),
                         ExactMatch(.SalesOrderMode_IsDisposalCheckInAndDestroy, True) AndAlso
