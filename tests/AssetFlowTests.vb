@@ -185,7 +185,7 @@ Public Class AssetFlowTests
   End Sub
 
   ''' <summary>Asset Details shows the asset in stock with its order no, arrival date and owner (the order's client), its
-  ''' audit trail starts with the check-in, and Asset Query moves it (not on the conveyor).</summary>
+  ''' audit trail starts with the check-in, and Asset Details and Asset Query move it (not on the conveyor).</summary>
   <Fact>
   Public Sub CheckedInAssetHasItsOrderOwnerAndStockOnAssetDetailsAndQuery()
     Dim order = NewOrder(_db, "AF details")
@@ -195,6 +195,7 @@ Public Class AssetFlowTests
 
     Dim details = _dal.Asset_Editor.Get(assetID).Data.Rows(0)
     Assert.True(details.Field(Of Boolean)(Silos.Asset_Editor.Fields.ISALLINSTOCK))
+    Assert.True(details.Field(Of Boolean)(Silos.Asset_Editor.Fields.ISNOTCONVEYOR))
     Assert.Equal(order.ClientID, details.Field(Of Integer?)(Silos.Asset_Editor.Fields.SALESORDERNO)) ' NewOrder numbers the order by its client
     Assert.Equal(Date.Today, details.Field(Of Date)(Silos.Asset_Editor.Fields.COMPOSITEDELIVERYDATE))
     Assert.Equal("AF details", details.Field(Of String)(Silos.Asset_Editor.Fields.OWNERCLIENTNAME))
@@ -259,6 +260,36 @@ Public Class AssetFlowTests
     Assert.Equal(before + 1, checkedIn())
     Dim work = _dal.SalesOrderLine_MoreWorkReq.Get(ConsignmentClientID:=order.ClientID).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal(reasonID, work.Field(Of Integer?)(Silos.SalesOrderLine_MoreWorkReq.Fields.RETURNREASONID))
+    Dim editor = _dal.SalesOrderLine_StockLayerStockLocationEditor.Get(work.Field(Of Integer)(Silos.SalesOrderLine_MoreWorkReq.Fields.SALESORDERLINEID), Nothing)
+    Assert.True(editor.GetSingleValue(Of Boolean)(Silos.SalesOrderLine_StockLayerStockLocationEditor.Fields.WORKREQATCHECKINYNANSWERID_ISYES, True)) ' as Record Work reads it
+  End Sub
+
+  ''' <summary>Change Serial No gives the line and its asset the new serial, and refuses another asset's serial.</summary>
+  <Fact>
+  Public Sub ChangedSerialNoIsTheAssetsAndAnotherAssetsIsRefused()
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim placed = CheckIn("AF-SER-" & tag)
+    CheckIn("AF-OTHER-" & tag)
+    Dim assetID = _dal.Asset_SimpleSearch.Get("AF-SER-" & tag).Data.Rows(0).Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)
+    Dim refused = _dal.SalesOrderLine_AssetSerialNo.Execute(assetID, "AF-OTHER-" & tag, placed.LineID)
+    Assert.False(refused.Success)
+    Assert.Contains("already in use", refused.UserErrorMessage)
+    Assert.True(_dal.SalesOrderLine_AssetSerialNo.Execute(assetID, "AF-NEW-" & tag, placed.LineID).Success)
+    Assert.Equal("AF-NEW-" & tag, _dal.Asset_Editor.Get(assetID).Data.Rows(0).Field(Of String)(Silos.Asset_Editor.Fields.ASSETSERIALNO))
+    Assert.Equal("AF-NEW-" & tag, Scalar(_db, "SELECT AssetSerialNo FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", placed.LineID))
+  End Sub
+
+  ''' <summary>An asset destroyed onto a certificate of destruction is locked for destruction on Asset Details, so Undo
+  ''' Destroy is not offered.</summary>
+  <Fact>
+  Public Sub AssetOnACertificateOfDestructionIsDestructionLocked()
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim placed = CheckIn("AF-DC-" & tag)
+    Assert.True(_dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderLineID:=placed.LineID).Success)
+    Dim destroyed = _dal.SalesOrderLine_DestroyAll.Execute(Date.Today, "C" & placed.CageID)
+    Assert.True(destroyed.Success, destroyed.ExtendedErrorMessage)
+    Dim assetID = _dal.Asset_SimpleSearch.Get("AF-DC-" & tag).Data.Rows(0).Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)
+    Assert.True(_dal.Asset_Editor.Get(assetID).Data.Rows(0).Field(Of Boolean)(Silos.Asset_Editor.Fields.ISDESTRUCTIONLOCKED))
   End Sub
 
 End Class

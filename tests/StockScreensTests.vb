@@ -113,6 +113,20 @@ Public Class StockScreensTests
     Assert.All({cage, first, second, rack}, Sub(name) Assert.Contains(name, cells))
   End Sub
 
+  ''' <summary>A cage made at check-in (Create New Stock Cage) names its asset type on the Stock Cages list and on Stock
+  ''' Cage Details, and has the status check-in gives its asset (here: no service contract).</summary>
+  <Fact>
+  Public Sub CageMadeAtCheckInHasItsAssetTypeAndStatus()
+    Dim dal = OpenDal(_db)
+    Dim locationId = CInt(RunSql(_db, "INSERT INTO dbo.Location (LocationName) VALUES ('Store ' || @p0) RETURNING LocationID", Guid.NewGuid().ToString("N").Substring(0, 6)))
+    Assert.True(dal.StockLocation_GenerateStockCage.Execute(AssetTypeID:=3, LayerCount:=1, LocationID:=locationId).Success)
+    Dim row = dal.StockLocation_StockCageList.Get(False, locationId).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal("Electricity Meter", row.Field(Of String)(Silos.StockLocation_StockCageList.Fields.STOCKCAGEASSETTYPENAME))
+    Assert.Equal("Checked In Service Contract Req", row.Field(Of String)(Silos.StockLocation_StockCageList.Fields.STOCKCAGEASSETSTATUSNAME))
+    Dim details = dal.StockLocation_StockCage.Get(row.Field(Of Integer)(Silos.StockLocation_StockCageList.Fields.STOCKLOCATIONID)).Data.Rows(0)
+    Assert.Equal("Electricity Meter", details.Field(Of String)(Silos.StockLocation_StockCage.Fields.STOCKCAGEASSETTYPENAME))
+  End Sub
+
   ''' <summary>A packet saved with two items (the editors' procedures) lists both items under the packet for its client only.</summary>
   <Fact>
   Public Sub PacketItemsAreListedForThePacketsClient()
