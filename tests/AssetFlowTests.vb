@@ -405,4 +405,38 @@ Public Class AssetFlowScreensTests
     Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "Add Stock Cage to close")
   End Sub
 
+  ''' <summary>In the order mode Check In Photo: OFF, Asset Check In opens the cage fields for an asset whose contract asks
+  ''' for a photo, so it is saved without one (and is then on Check In Photo Req).</summary>
+  <Fact>
+  Public Sub CheckInPhotoOffOpensTheCageFieldsWithoutThePhoto()
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim clientID = CInt(Scalar(_db, "INSERT INTO dbo.Client (ClientName) VALUES (@p0) RETURNING ClientID", "AFS photo " & tag))
+    Dim contract = _dal.ServiceContract.Save(3, clientID, True, Nothing, Nothing, "AFS photo " & tag, 3, False, Nothing, True)
+    Scalar(_db, "UPDATE dbo.ServiceContract SET IsCheckInPhotoReq = true WHERE ServiceContractID = @p0", contract.ReturnValue)
+    Assert.True(_dal.ServiceContract_Confirm.Execute(contract.ReturnValue, False).Success)
+    Dim order = _dal.SalesOrder.Save(clientID, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(_dal.SalesOrder_Delivery.Execute(order.ReturnValue, 100, 7, 1).Success)
+    Dim pallet = _dal.StockLocation_DeliveryPalletList.Get(order.ReturnValue, Nothing, Nothing, Nothing).Data.Rows(0).Field(Of Integer)(Silos.StockLocation_DeliveryPalletList.Fields.STOCKLOCATIONID)
+
+    Dim dialog = OpenDialog(Of GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)(GetType(GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Configuration),
+                   New GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.SpawnParameters With {.DeliveryPalletStockLocationID = pallet, .SalesOrderMode_IsNotCheckInPhotoReq = True})
+    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)
+    Ui.OnUI(dialog, Function()
+                      Dim box = fields.AssetSerialNoTextBox.Controls(0) ' typed in, then the box is left (Tab): the serial's look-up
+                      box.Focus()
+                      box.Text = "AFS-PH-" & tag
+                      GetType(System.Windows.Forms.Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+                      Return True
+                    End Function)
+    Ui.WaitUntil(Function() Ui.OnUI(dialog, Function() fields.AssetMatchTypeID.HasValue), "the serial's look-up")
+    Ui.OnUI(dialog, Function()
+                      fields.AssetTypeIDComboBox.SelectedValue = 3
+                      Return True
+                    End Function)
+    Ui.WaitUntil(Function() Ui.OnUI(dialog, Function() fields.IsCheckInPhotoReq = True), "the contract's photo requirement")
+    Assert.Equal(PermissionType.FullAccess, Ui.OnUI(dialog, Function() fields.StockCageStockLocationNameTextBox.ControlPermissions.CurrentPermissionType))
+    dialog.BeginInvoke(New Action(Sub() fields.MainCancelButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "Asset Check In to close")
+  End Sub
+
 End Class
