@@ -65,8 +65,9 @@ LANGUAGE plpgsql AS $$
 BEGIN
     IF $6 IS NULL OR $6 = 0 THEN
         INSERT INTO dbo.salesorderload AS t (drivername, haulierbookingref, haulierid, loadtypeid, notes, vehiclereg,
-                scheduledcollectiondate, scheduleddeliverydate, addedtext)
-        VALUES ($1, $2, $3, $4, $5, $7, $8, $9, to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+                scheduledcollectiondate, scheduleddeliverydate, addedtext, salesorderloadstatusname)
+        VALUES ($1, $2, $3, $4, $5, $7, $8, $9, to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'),
+                (SELECT s.salesorderloadstatusname FROM dbo.salesorderloadstatus s WHERE s.salesorderloadstatusid = 1))
         RETURNING t.salesorderloadid INTO SalesOrderLoadID;
         UPDATE dbo.salesorderload t SET loadnotext = 'CL' || lpad(t.salesorderloadid::text, 6, '0'),
             loadfullname = 'CL' || lpad(t.salesorderloadid::text, 6, '0')
