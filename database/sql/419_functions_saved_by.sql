@@ -1,0 +1,30 @@
+-- Saves that record who saved a row and when, as the lists read it (issue 40): Template Files' Added By and Last
+-- Updated By, and Client Price Updates' Last Updated. 210_functions_silos.sql leaves these procedures to this file.
+
+-- Silos/TemplateFile
+CREATE FUNCTION dbo."usp_savetemplatefile"("filerefid" integer DEFAULT NULL, "templatedesc" text DEFAULT NULL, INOUT "templatefileid" integer DEFAULT NULL, "templatename" text DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."templatefile" AS t ("filerefid", "templatedesc", "templatename", "addedtext") VALUES ($1, $2, $4, concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))) RETURNING t."templatefileid" INTO "usp_savetemplatefile"."templatefileid";
+    ELSE
+        UPDATE dbo."templatefile" AS t SET "filerefid" = $1, "templatedesc" = $2, "templatename" = $4 WHERE t."templatefileid" = $3;
+    END IF;
+    UPDATE dbo."templatefile" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    WHERE t."templatefileid" = "usp_savetemplatefile"."templatefileid";
+END $$;
+
+-- Silos/ClientPriceItem
+CREATE FUNCTION dbo."usp_saveclientpriceitem"("clientprice" numeric DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, INOUT "clientpriceitemid" integer DEFAULT NULL, "fromdate" date DEFAULT NULL, "markuppercent" numeric DEFAULT NULL, "clientid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."clientpriceitem" AS t ("clientprice", "clientpriceid", "fromdate", "markuppercent", "clientid", "invoicelinetypeid", "assettypeid") VALUES ($1, $2, $4, $5, $6, $7, $8) RETURNING t."clientpriceitemid" INTO "usp_saveclientpriceitem"."clientpriceitemid";
+    ELSE
+        UPDATE dbo."clientpriceitem" AS t SET "clientprice" = $1, "clientpriceid" = $2, "fromdate" = $4, "markuppercent" = $5, "clientid" = $6, "invoicelinetypeid" = $7, "assettypeid" = $8 WHERE t."clientpriceitemid" = $3;
+    END IF;
+    UPDATE dbo."clientpriceitem" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    WHERE t."clientpriceitemid" = "usp_saveclientpriceitem"."clientpriceitemid";
+END $$;
