@@ -102,7 +102,7 @@ Public Class InvoicingTests
   End Sub
 
   ''' <summary>Client Price Updates: a price the Client Prices grid saved from today with no end date is Current; one
-  ''' from tomorrow is not yet.</summary>
+  ''' from tomorrow is not yet; each shows when it was saved (Last Updated).</summary>
   <Fact>
   Public Sub PriceSavedByTheGridIsCurrentWhileTodayIsInItsDates()
     Dim dal = OpenDataLayer(_db)
@@ -115,6 +115,7 @@ Public Class InvoicingTests
     dal.ExpireAllCache()
     Dim items = dal.ClientPriceItem.Get(priceId).Data.AsEnumerable()
     Assert.Equal({True, False}, items.Select(Function(r) r.Field(Of Boolean)(Silos.ClientPriceItem.Fields.ISCURRENT)))
+    Assert.All(items, Sub(r) Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), r.Field(Of String)(Silos.ClientPriceItem.Fields.LASTUPDATEDTEXT)))
   End Sub
 
   ''' <summary>An asset checked in on an order counts as Checked In in Work In Progress and in Operative Activity.</summary>

@@ -161,7 +161,7 @@ Public Class OrdersTests
     File.Delete(workbook)
   End Sub
 
-  ''' <summary>Consignment Loads: Load Details reads a new load's number and cancelled text (none), and once the load
+  ''' <summary>Consignment Loads: Load Details reads a new load's number, cancelled text (none) and status (Open), and once the load
   ''' is cancelled the text of when.</summary>
   <Fact>
   Public Sub ConsignmentLoadDetailsReadsItsCancelledText()
@@ -169,7 +169,7 @@ Public Class OrdersTests
     Dim saved = dal.SalesOrderLoad.Save(Nothing, "HB-1", Nothing, 1, Nothing, Nothing, "AB12CDE", Nothing, Nothing)
     Assert.True(saved.Success, saved.ErrorMessage)
     Dim load = dal.SalesOrderLoad.Get(CInt(saved.ReturnValue))
-    Assert.Equal({"CL" & CInt(saved.ReturnValue).ToString("000000"), Nothing}, {load.GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.LOADNOTEXT), load.GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.CANCELLEDTEXT)})
+    Assert.Equal({"CL" & CInt(saved.ReturnValue).ToString("000000"), Nothing, "Open"}, {load.GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.LOADNOTEXT), load.GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.CANCELLEDTEXT), load.GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.SALESORDERLOADSTATUSNAME)})
     Assert.True(dal.SalesOrderLoad_Cancel.Execute(CInt(saved.ReturnValue)).Success)
     dal.ExpireAllCache()
     Assert.StartsWith(Date.Now.ToString("dd/MM/yyyy"), dal.SalesOrderLoad.Get(CInt(saved.ReturnValue)).GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.CANCELLEDTEXT))

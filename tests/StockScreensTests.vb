@@ -116,7 +116,7 @@ Public Class StockScreensTests
   ''' <summary>
   ''' Lists show what their rows hold (issue 40): an asset checked in to a cage of a place has the place as its Stock
   ''' Location in Assets and its CSV (with its contract's service type), its layer on Needs More Work and who moved it on
-  ''' its movements; a failure category its description, a template its file's name, a nominal code who saved it, new
+  ''' its movements; a failure category its description, a template its file's name and who added and saved it, a nominal code who saved it, new
   ''' service steps their Step No, a place stocktake's items that place as expected, a conveyor check-in its status and arrival.
   ''' </summary>
   <Fact>
@@ -145,7 +145,9 @@ Public Class StockScreensTests
     Assert.Equal("Scratched case " & tag, dal.FailureCategory_List.Get(category).Data.Rows(0).Field(Of String)(Silos.FailureCategory_List.Fields.FAILURECATEGORYSHORTDESC))
     Dim file = CInt(dal.FileRef.Save(Nothing, ".xlsx", "Template " & tag, Nothing, Nothing, Nothing, Nothing, Nothing).ReturnValue)
     Dim template = CInt(dal.TemplateFile.Save(file, Nothing, Nothing, "Import " & tag).ReturnValue)
-    Assert.Equal($"Template {tag}.xlsx", dal.TemplateFile.Get(template).Data.Rows(0).Field(Of String)(Silos.TemplateFile.Fields.FILEREFFULLNAME))
+    Dim templateRow = dal.TemplateFile.Get(template).Data.Rows(0)
+    Assert.Equal($"Template {tag}.xlsx", templateRow.Field(Of String)(Silos.TemplateFile.Fields.FILEREFFULLNAME))
+    Assert.All({Silos.TemplateFile.Fields.ADDEDTEXT, Silos.TemplateFile.Fields.LASTUPDATEDTEXT}, Sub(f) Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), templateRow.Field(Of String)(f)))
     Dim code = CInt(dal.NominalCode.Save(True, "N" & tag, Nothing, "Sales " & tag).ReturnValue)
     For Each stepName In {"Visual", "Functional"}
       Assert.True(dal.ServiceItem.Save(contract, Nothing, stepName, 1, False, False, False, Nothing, Nothing, True, Nothing).Success)
