@@ -80,7 +80,8 @@ Public Class DataBinder
                 .Grid.ControlPermissions.RuntimePermissionType = PermissionType.Full
 
                 ' Populate Grid Control
-                With Grid_DATA.CacheItem.Data
+                Dim data = Grid_DATA.CacheItem.Data
+                With data
 
                     ' Add Grid Columns
                     .Columns.Add(New DataColumn(Fields.Grid_Columns.COLUMN_ISVALID.ColumnName, GetType(Boolean)) With {.DefaultValue = True})
@@ -182,7 +183,7 @@ Public Class DataBinder
 
                     ' Bind data to grid
                     _cfg.Fields.Grid.ErrorData = Nothing
-                    _cfg.Fields.Grid.RefreshGrid(Grid_DATA.CacheItem.Data, Nothing)
+                    _cfg.Fields.Grid.RefreshGrid(data, Nothing)
 
                     ' Apply permissiosn
                     _cfg.Fields.Grid.ControlPermissions.ApplyPermissionType()

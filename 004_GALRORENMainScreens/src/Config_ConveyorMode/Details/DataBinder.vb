@@ -297,7 +297,8 @@ Namespace Config_ConveyorMode.Details
                         ConveyorLaneGrid_DATA.CacheItem = APSV.DataLayer.ConveyorLane_List.Get(False)
                         If Not ConveyorLaneGrid_DATA.CacheItem.Success Then Throw New ScreenDataException(ConveyorLaneGrid_DATA.CacheItem)
                         .ConveyorLaneGrid.ControlPermissions.RuntimePermissionType = PermissionType.Editable
-                        With ConveyorLaneGrid_DATA.CacheItem.Data
+                        Dim data = ConveyorLaneGrid_DATA.CacheItem.Data
+                        With data
 
                             'ADD IN EXTRA COLUMNS
                             .Columns.Add(New Global.System.Data.DataColumn(Fields.ConveyorLaneGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Global.System.Boolean)) With {.DefaultValue = True})
@@ -379,7 +380,7 @@ Namespace Config_ConveyorMode.Details
                         ' ErrorData stops a later refresh from applying the same errors a second
                         ' time.
                         .ConveyorLaneGrid.ErrorData = Nothing
-                        .ConveyorLaneGrid.RefreshGrid(ConveyorLaneGrid_DATA.CacheItem.Data)
+                        .ConveyorLaneGrid.RefreshGrid(data)
                         .ConveyorLaneGrid.ControlPermissions.DesignPermissionType = PermissionType.Editable
                     Else
                         .ConveyorLaneGrid.ControlPermissions.DesignPermissionType = PermissionType.Hidden
@@ -534,7 +535,8 @@ Namespace Config_ConveyorMode.Details
                         ConveyorLaneOwnerClientGrid_DATA.CacheItem = APSV.DataLayer.ConveyorLaneOwnerClient.Get()
                         If Not ConveyorLaneOwnerClientGrid_DATA.CacheItem.Success Then Throw New ScreenDataException(ConveyorLaneOwnerClientGrid_DATA.CacheItem)
                         .ConveyorLaneOwnerClientGrid.ControlPermissions.RuntimePermissionType = PermissionType.Editable
-                        With ConveyorLaneOwnerClientGrid_DATA.CacheItem.Data
+                        Dim data = ConveyorLaneOwnerClientGrid_DATA.CacheItem.Data
+                        With data
 
                             'ADD IN EXTRA COLUMNS
                             .Columns.Add(New Global.System.Data.DataColumn(Fields.ConveyorLaneOwnerClientGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Global.System.Boolean)) With {.DefaultValue = True})
@@ -595,7 +597,7 @@ Namespace Config_ConveyorMode.Details
                         End With
 
                         .ConveyorLaneOwnerClientGrid.ErrorData = Nothing
-                        .ConveyorLaneOwnerClientGrid.RefreshGrid(ConveyorLaneOwnerClientGrid_DATA.CacheItem.Data)
+                        .ConveyorLaneOwnerClientGrid.RefreshGrid(data)
                         .ConveyorLaneOwnerClientGrid.ControlPermissions.DesignPermissionType = PermissionType.Editable
 
                     Else

@@ -69,7 +69,8 @@ Public Class DataBinder
         .Grid.ControlPermissions.RuntimePermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly
 
         ' add all needed extra "MANUAL" columns
-        With Grid_DATA.CacheItem.Data
+        Dim data = Grid_DATA.CacheItem.Data
+        With data
 
           ' These columns are added before the error rows are restored because the stored error
           ' rows are copied in by ItemArray, so both tables must have the same columns in the same
@@ -96,7 +97,7 @@ Public Class DataBinder
 
               ' Error rows are matched to fetched rows by SalesOrderLineID. A fetched row with a
               ' null ID never matches, since the comparison gives Nothing rather than True.
-              Dim grid_rows = (From row As DataRow In CType(Grid_DATA.CacheItem.Data.Rows, DataRowCollection) Select row).Where(Function(row) row.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName) = row_error_id).Select(Function(row) row)
+              Dim grid_rows = (From row As DataRow In CType(data.Rows, DataRowCollection) Select row).Where(Function(row) row.Field(Of Integer?)(Fields.Grid_Columns.SalesOrderLineID.ColumnName) = row_error_id).Select(Function(row) row)
 
               ' No fetched row has this ID any more, so the error cannot be shown and is listed
               ' for the user instead.
@@ -112,7 +113,7 @@ Public Class DataBinder
 
                 ' The stored error row replaces the whole fetched row, so the values the user had
                 ' entered are shown again instead of the values from the database.
-                Grid_DATA.CacheItem.Data.Rows(Grid_DATA.CacheItem.Data.Rows.IndexOf(grid_rows(0))).ItemArray = error_row.ItemArray
+                data.Rows(data.Rows.IndexOf(grid_rows(0))).ItemArray = error_row.ItemArray
 
               End If
 
@@ -120,9 +121,9 @@ Public Class DataBinder
 
               ' An error row with no SalesOrderLineID has no row in the database, so it is added
               ' at the top of the grid.
-              Dim new_grid_row As DataRow = Grid_DATA.CacheItem.Data.NewRow
+              Dim new_grid_row As DataRow = data.NewRow
               new_grid_row.ItemArray = error_row.ItemArray
-              Grid_DATA.CacheItem.Data.Rows.InsertAt(new_grid_row, 0)
+              data.Rows.InsertAt(new_grid_row, 0)
 
             End If
 
@@ -158,7 +159,7 @@ Public Class DataBinder
         ' The error data is cleared so that the next refresh does not restore the same errors
         ' again.
         .Grid.ErrorData = Nothing
-        .Grid.RefreshGrid(Grid_DATA.CacheItem.Data, Nothing)
+        .Grid.RefreshGrid(data, Nothing)
 
         ' Applied after RefreshGrid so that the read-only setting and the error button setting
         ' reach the rebuilt grid.

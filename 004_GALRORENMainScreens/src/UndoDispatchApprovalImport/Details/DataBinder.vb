@@ -142,7 +142,8 @@ Namespace UndoDispatchApprovalImport.Details
 
 						.UndoDispatchApproval_ValidImportGrid.ControlPermissions.RuntimePermissionType = Security.PermissionType.Write
 
-						With UndoDispatchApproval_ValidImportGrid_DATA.CacheItem.Data
+						Dim data = UndoDispatchApproval_ValidImportGrid_DATA.CacheItem.Data
+						With data
 
 							' These columns must exist before the error rows are merged. A copied
 							' ItemArray with more values than the table has columns is rejected.
@@ -227,7 +228,7 @@ Namespace UndoDispatchApprovalImport.Details
 							' Clearing ErrorData stops the next refresh from merging the same
 							' errors again.
 							_cfg.Fields.UndoDispatchApproval_ValidImportGrid.ErrorData = Nothing
-							_cfg.Fields.UndoDispatchApproval_ValidImportGrid.RefreshGrid(UndoDispatchApproval_ValidImportGrid_DATA.CacheItem.Data, Nothing)
+							_cfg.Fields.UndoDispatchApproval_ValidImportGrid.RefreshGrid(data, Nothing)
 
 						End With
 
@@ -279,7 +280,8 @@ Namespace UndoDispatchApprovalImport.Details
 
 						.UndoDispatchApproval_InvalidImportGrid.ControlPermissions.RuntimePermissionType = Security.PermissionType.Write
 
-						With UndoDispatchApproval_InvalidImportGrid_DATA.CacheItem.Data
+						Dim data = UndoDispatchApproval_InvalidImportGrid_DATA.CacheItem.Data
+						With data
 
 							.Columns.Add(New DataColumn(Fields.UndoDispatchApproval_InvalidImportGrid_Columns.COLUMN_ISVALID.ColumnName, GetType(Boolean)) With {
 								.DefaultValue = True
@@ -345,7 +347,7 @@ Namespace UndoDispatchApprovalImport.Details
 							End If
 
 							_cfg.Fields.UndoDispatchApproval_InvalidImportGrid.ErrorData = Nothing
-							_cfg.Fields.UndoDispatchApproval_InvalidImportGrid.RefreshGrid(UndoDispatchApproval_InvalidImportGrid_DATA.CacheItem.Data, Nothing)
+							_cfg.Fields.UndoDispatchApproval_InvalidImportGrid.RefreshGrid(data, Nothing)
 
 						End With
 
