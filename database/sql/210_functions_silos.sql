@@ -3698,25 +3698,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ModelGroupItem
-CREATE TYPE dbo."usp_getmodelgroupitem_row" AS ("assetmodelid" integer, "assettypeid" integer, "clientid" integer, "modelgroupid" integer, "modelgroupitemid" integer, "servicecontractid" integer, "isforeignassetmodelgroup" boolean, "isservicecontractmodelgroup" boolean, "isrepatassetmodelgroup" boolean, "isnotdefault" boolean);
-CREATE FUNCTION dbo."usp_getmodelgroupitem"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "isforeignassetmodelgroup" boolean DEFAULT NULL, "isservicecontractmodelgroup" boolean DEFAULT NULL, "isrepatassetmodelgroup" boolean DEFAULT NULL, "isnotdefault" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getmodelgroupitem_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."assettypeid",
-           t."clientid",
-           t."modelgroupid",
-           t."modelgroupitemid",
-           t."servicecontractid",
-           t."isforeignassetmodelgroup",
-           t."isservicecontractmodelgroup",
-           t."isrepatassetmodelgroup",
-           t."isnotdefault"
-    FROM dbo."modelgroupitem" t
-    WHERE ($3 IS NULL OR t."modelgroupid" = $3)
-    ORDER BY t."modelgroupitemid"
-$$;
-
--- Silos/ModelGroupItem
 CREATE FUNCTION dbo."usp_savemodelgroupitem"("assetmodelid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, INOUT "modelgroupitemid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column
