@@ -168,6 +168,25 @@ Public Class ConveyorTests
     Assert.Contains("""conveyorNo"": 3", CStr(api.ReSortResponseTextBox.Value))
   End Sub
 
+  ''' <summary>Conveyor Settings' Owner Lanes grid saves a new owner's lane (its Save reads the row's state columns).</summary>
+  <Fact>
+  Public Sub OwnerLanesSavesAnOwnersLane()
+    Dim owner = OrdersData.NewOrder(_db, "Lane owner " & Guid.NewGuid().ToString("N")).ClientID
+    Dim cfg As New Settings.Configuration()
+    cfg.Initialise(New Settings.SpawnParameters())
+    Dim fields = CType(CType(cfg, RalnoRo.WinForms.Base.Configuration).Fields, Settings.Fields)
+    Dim binder As New Settings.DataBinder(cfg)
+    binder.RefreshControls()
+    binder.Refresh_ConveyorLaneOwnerClientGrid()
+    Dim row = fields.ConveyorLaneOwnerClientGrid.Data.Rows.Add()
+    row("OWNERCLIENTID") = owner
+    row("CONVEYORLANEID") = 3
+    row("COLUMN_HASCHANGED") = True
+    fields.ConveyorLaneOwnerClientGrid.IsDirty = True
+    Assert.True(binder.ConveyorLaneOwnerClientGrid_Save())
+    Assert.Equal(3, CInt(RunSql(_db, "SELECT ConveyorLaneID FROM dbo.ConveyorLaneOwnerClient WHERE OwnerClientID = @p0", owner)))
+  End Sub
+
   ''' <summary>The response box's traffic light, with the response as the message when it differs.</summary>
   Private Shared Sub Shows(colour As Drawing.Color, response As RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox)
     Assert.True(colour = response.ReadOnlyBackColor, CStr(response.Value))

@@ -383,7 +383,7 @@ Public Class OrdersTests
       .SecurityContext = New RalnoRo.WinForms.Security.SecurityContext(OpenDataLayer(_db).DBUserPermission.Get(DatabaseFixture.User).Data)}
     Try
       Dim fields As New GALROREN.Main.Screens.Client.Details.Fields(New GALROREN.Main.Screens.Client.Details.Configuration())
-      For Each grid In {fields.ModelGroup_RepatAssetGrid, fields.ModelGroup_ForeignAssetGrid}
+      For Each grid In {fields.ModelGroup_RepatAssetGrid, fields.ModelGroup_ForeignAssetGrid, fields.ModelGroupItem_RepatAssetGrid, fields.ModelGroupItem_ForeignAssetGrid}
         Using form As New System.Windows.Forms.Form
           form.Controls.Add(grid)
           form.Show()
@@ -403,11 +403,28 @@ Public Class OrdersTests
           Assert.True(cell.OwningColumn.Visible AndAlso Not cell.ReadOnly)
           Assert.Equal("Asset Type", cell.OwningColumn.HeaderText)
           Assert.Equal("Gas Regulator", cell.FormattedValue)
+          If grid.Name.StartsWith("ModelGroupItem") Then Assert.True({"MODELGROUPID", "ASSETMODELID"}.All(Function(c) cell.DataGridView.Columns(c).Visible AndAlso Not cell.DataGridView.Columns(c).ReadOnly))
         End Using
       Next
     Finally
       RalnoRo.WinForms.Settings.WFSV.CurrentUser = Nothing
     End Try
+  End Sub
+
+  ''' <summary>Client Details' Model Group Item tabs list an item saved to a client's foreign or repat group (the item takes its
+  ''' group's client, asset type and kind), each on its own tab.</summary>
+  <Fact>
+  Public Sub ModelGroupItemsAreListedWithTheirGroupsClientAndKind()
+    Dim dal = OpenDataLayer(_db)
+    Dim clientId = NewOrder(_db, "Model group items " & Guid.NewGuid().ToString("N")).ClientID
+    Dim foreignGroup = CInt(dal.ModelGroup.Save(2, clientId, Nothing, "Foreign", Nothing, True, False, True).ReturnValue)
+    Dim repatGroup = CInt(dal.ModelGroup.Save(2, clientId, Nothing, "Repat", Nothing, False, True, True).ReturnValue)
+    Assert.True(dal.ModelGroupItem.Save(3000, foreignGroup, Nothing).Success)
+    Assert.True(dal.ModelGroupItem.Save(3000, repatGroup, Nothing).Success)
+    Assert.Equal({foreignGroup}, dal.ModelGroupItem.Get(Nothing, clientId, Nothing, Nothing, IsForeignAssetModelGroup:=True).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("MODELGROUPID")))
+    Dim repat = dal.ModelGroupItem.Get(2, clientId, Nothing, Nothing, IsRepatAssetModelGroup:=True).Data.AsEnumerable().Single()
+    Assert.Equal(repatGroup, repat.Field(Of Integer)("MODELGROUPID"))
+    Assert.Equal(clientId, repat.Field(Of Integer)("CLIENTID"))
   End Sub
 
   ''' <summary>Asset Owner Summary lists the TorviNo client and a client with client assets, not another; the TorviNo
