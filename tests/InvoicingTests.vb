@@ -85,6 +85,19 @@ Public Class InvoicingTests
     Assert.True(dal.Client.Get(clientId).Data.Rows(0).Field(Of Boolean)(Silos.Client.Fields.HASSERVICECONTRACT))
   End Sub
 
+  ''' <summary>Client Details counts the repat and foreign model groups its grids saved (their tab captions).</summary>
+  <Fact>
+  Public Sub ClientDetailsCountsItsRepatAndForeignModelGroups()
+    Dim dal = OpenDataLayer(_db)
+    Dim clientId = NewOrder(_db, "Model group client").ClientID
+    Assert.True(dal.ModelGroup.Save(3, clientId, Nothing, "Repat group", Nothing, False, True, True).Success)
+
+    dal.ExpireAllCache()
+    Dim client = dal.Client.Get(clientId).Data.Rows(0)
+    Assert.Equal(1, client.Field(Of Integer?)(Silos.Client.Fields.REPATASSETMODELGROUPCOUNT))
+    Assert.Equal(0, client.Field(Of Integer?)(Silos.Client.Fields.FOREIGNASSETMODELGROUPCOUNT))
+  End Sub
+
   ''' <summary>Client Prices: a price typed at the Price At Date is saved from that date (the row's FromDate) and shown there.</summary>
   <Fact>
   Public Sub PriceTypedInTheClientPricesListShowsAtItsPriceDate()

@@ -151,7 +151,8 @@ UPDATE dbo.salesordertype SET isuseroption = true, isincoming = salesordertypeid
 UPDATE dbo.clientinvoicegrouptype SET isuseroption = clientinvoicegrouptypeid IN (1, 2, 3), isinvoicegroup = clientinvoicegrouptypeid = 2;
 
 -- Client.Details (Silos/Client): its main address and key contact from their own rows (Address.Editor, Contact.Editor),
--- HasServiceContract as the simple list computes it, the rest as the generated one.
+-- HasServiceContract as the simple list computes it, its foreign and repat model group counts from its model groups, the rest
+-- as the generated one.
 CREATE TYPE dbo."usp_getclient_row" AS ("clientid" integer, "clientname" text, "contactcount" integer, "isactive" boolean, "keycontactemail" text, "keycontactname" text, "keycontactphone" text, "mainaddressid" integer, "town" text, "address1" text, "address2" text, "address3" text, "county" text, "postcode" text, "clientref" text, "clientassetmodelcount" integer, "isforeignassetcheckinphotoreq" boolean, "clienttext" text, "clientassettypecount" integer, "hasclientassetimport_torvino" boolean, "hasnoclientassetimport_torvino" boolean, "istorvino" boolean, "clientbadgelabelcount" integer, "foreignassetmodelgroupcount" integer, "clientinvoicelinetypecount" integer, "accountmanageruid" integer, "creditdays" integer, "invoicefootertext" text, "invoicefrequencyid" integer, "statementapprovalfinallimitdays" integer, "statementapprovalwarningdays" integer, "clientinvoicegroupcount" integer, "isinvoicebyinvoicetype" boolean, "hasactiveconfirmedservicecontract" boolean, "isnotowner" boolean, "repatassetmodelgroupcount" integer, "ismixedrepatstockcage" boolean, "hasservicecontract" boolean, "ismanufacturer" boolean, "isunknown" boolean, "isnotownerorinstaller" boolean, "trackingcodeprefix" text, "isporefreq" boolean, "defaultclientinvoicegrouptypeid" integer);
 CREATE FUNCTION dbo."usp_getclient"("clientid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
@@ -178,7 +179,7 @@ RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
            NOT EXISTS (SELECT 1 FROM dbo.clientassetimport_torvino i WHERE i."ClientID" = t.clientid),
            dbo.Client_IsTorviNo(t),
            (SELECT count(*)::int FROM dbo."clientbadgelabel" x WHERE x."clientid" = t."clientid"),
-           t."foreignassetmodelgroupcount",
+           (SELECT count(*)::int FROM dbo."modelgroup" x WHERE x."clientid" = t."clientid" AND x."isforeignassetmodelgroup"),
            (SELECT count(*)::int FROM dbo."clientinvoicelinetype" x WHERE x."clientid" = t."clientid"),
            t."accountmanageruid",
            t."creditdays",
@@ -190,7 +191,7 @@ RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
            t."isinvoicebyinvoicetype",
            t."hasactiveconfirmedservicecontract",
            t."isnotowner",
-           t."repatassetmodelgroupcount",
+           (SELECT count(*)::int FROM dbo."modelgroup" x WHERE x."clientid" = t."clientid" AND x."isrepatassetmodelgroup"),
            t."ismixedrepatstockcage",
            EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.clientid = t.clientid AND c.isactive),
            t."ismanufacturer",
