@@ -81,8 +81,12 @@ Public Class InvoicingTests
     Dim clientId = NewOrder(_db, "Contract client").ClientID
     Assert.True(dal.ServiceContract.Save(1, clientId, True, Nothing, Nothing, "Invoice group contract " & clientId, 1, False, Nothing, True).Success)
 
+    Assert.True(dal.ClientInvoiceGroup.Save(clientId, Nothing, "Group " & clientId, Nothing, True).Success)
+
     dal.ExpireAllCache()
     Assert.True(dal.Client.Get(clientId).Data.Rows(0).Field(Of Boolean)(Silos.Client.Fields.HASSERVICECONTRACT))
+    ' its Invoice Groups tab shows who last saved a group
+    Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), dal.ClientInvoiceGroup.Get(clientId).Data.Rows(0).Field(Of String)(Silos.ClientInvoiceGroup.Fields.LASTUPDATEDTEXT))
   End Sub
 
   ''' <summary>Client Details counts the repat and foreign model groups its grids saved (their tab captions).</summary>

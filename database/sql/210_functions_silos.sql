@@ -1376,18 +1376,6 @@ RETURNS SETOF dbo."usp_getclientinvoicegroup_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/ClientInvoiceGroup
-CREATE FUNCTION dbo."usp_saveclientinvoicegroup"("clientid" integer DEFAULT NULL, INOUT "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegroupname" text DEFAULT NULL, "description" text DEFAULT NULL, "isactive" boolean DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."clientinvoicegroup" AS t ("clientid", "clientinvoicegroupname", "description", "isactive") VALUES ($1, $3, $4, coalesce($5, false)) RETURNING t."clientinvoicegroupid" INTO "usp_saveclientinvoicegroup"."clientinvoicegroupid";
-    ELSE
-        UPDATE dbo."clientinvoicegroup" AS t SET "clientid" = $1, "clientinvoicegroupname" = $3, "description" = $4, "isactive" = coalesce($5, false) WHERE t."clientinvoicegroupid" = $2;
-    END IF;
-END $$;
-
--- Silos/ClientInvoiceGroup
 CREATE FUNCTION dbo."usp_deleteclientinvoicegroup"("clientinvoicegroupid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column

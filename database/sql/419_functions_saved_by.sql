@@ -1,5 +1,5 @@
 -- Saves that record who saved a row and when, as the lists read it (issue 40): Template Files' Added By and Last
--- Updated By, and Client Price Updates' Last Updated. 210_functions_silos.sql leaves these procedures to this file.
+-- Updated By, Client Price Updates' and a client's Invoice Groups' Last Updated. 210_functions_silos.sql leaves these procedures to this file.
 
 -- Silos/TemplateFile
 CREATE FUNCTION dbo."usp_savetemplatefile"("filerefid" integer DEFAULT NULL, "templatedesc" text DEFAULT NULL, INOUT "templatefileid" integer DEFAULT NULL, "templatename" text DEFAULT NULL)
@@ -27,4 +27,18 @@ BEGIN
     END IF;
     UPDATE dbo."clientpriceitem" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
     WHERE t."clientpriceitemid" = "usp_saveclientpriceitem"."clientpriceitemid";
+END $$;
+
+-- Silos/ClientInvoiceGroup
+CREATE FUNCTION dbo."usp_saveclientinvoicegroup"("clientid" integer DEFAULT NULL, INOUT "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegroupname" text DEFAULT NULL, "description" text DEFAULT NULL, "isactive" boolean DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF $2 IS NULL OR $2 = 0 THEN
+        INSERT INTO dbo."clientinvoicegroup" AS t ("clientid", "clientinvoicegroupname", "description", "isactive") VALUES ($1, $3, $4, coalesce($5, false)) RETURNING t."clientinvoicegroupid" INTO "usp_saveclientinvoicegroup"."clientinvoicegroupid";
+    ELSE
+        UPDATE dbo."clientinvoicegroup" AS t SET "clientid" = $1, "clientinvoicegroupname" = $3, "description" = $4, "isactive" = coalesce($5, false) WHERE t."clientinvoicegroupid" = $2;
+    END IF;
+    UPDATE dbo."clientinvoicegroup" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    WHERE t."clientinvoicegroupid" = "usp_saveclientinvoicegroup"."clientinvoicegroupid";
 END $$;
