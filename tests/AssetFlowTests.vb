@@ -82,6 +82,8 @@ Public Class AssetFlowTests
     Assert.Equal(0, _dal.AssetStorage_End.Execute(Nothing, Nothing, "C" & placed.CageID, 1).ReturnValue) ' ended already
     Dim storage = _dal.AssetStorage.Get(placed.LineID).Data.Rows.Cast(Of DataRow).Single()
     Assert.Equal(Date.Today, storage.Field(Of Date)(Silos.AssetStorage.Fields.ENDDATE))
+    Assert.NotEmpty(storage.Field(Of String)(Silos.AssetStorage.Fields.ADDEDTEXT)) ' Asset Details' storage grid
+    Assert.NotEmpty(storage.Field(Of String)(Silos.AssetStorage.Fields.LASTUPDATEDTEXT))
   End Sub
 
   <Fact>
@@ -94,6 +96,7 @@ Public Class AssetFlowTests
 
     Assert.True(_dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, placed.LineID, Nothing).Success)
     Dim steps = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID)
+    Assert.Empty(_dal.AssetServiceItem_List.Get(2, placed.LineID).Data.Rows) ' Asset Processing's step type filter
     Dim stepID = steps.Data.Rows.Cast(Of DataRow).Single().Field(Of Integer)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMID)
     ' The step's editor reads its asset from the step (AssetServiceItem.Editor's DataBinder).
     Dim editor = _dal.AssetServiceItem.Get(stepID)
@@ -105,6 +108,12 @@ Public Class AssetFlowTests
     Assert.True(_dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, placed.LineID, Nothing).Success)
     Dim processed = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID).Data.Rows(0)
     Assert.Equal("Pass", processed.Field(Of String)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMSTATUSNAME))
+
+    ' a processed asset destroyed stays Destroyed when its totals are worked out again (the Destruction breakdown reads it)
+    Assert.True(_dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderLineID:=placed.LineID).Success)
+    Assert.True(_dal.SalesOrderLine_DestroyAll.Execute(Date.Today, "C" & placed.CageID).Success)
+    Assert.True(_dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, placed.LineID, Nothing).Success)
+    Assert.Equal(6, Scalar(_db, "SELECT a.AssetStatusID FROM dbo.Asset a JOIN dbo.SalesOrderLine l ON l.AssetID = a.AssetID WHERE l.SalesOrderLineID = @p0", placed.LineID))
   End Sub
 
   ''' <summary>An asset checked in without a service contract is counted on Service Contract Req until it is given one.</summary>
@@ -120,6 +129,7 @@ Public Class AssetFlowTests
     Assert.True(_dal.SalesOrderLine_ServiceContractID.Execute(ServiceContractID:=contract.ReturnValue, SalesOrderLineID:=line.ReturnValue).Success)
     _dal.ExpireAllCache()
     Assert.Equal(0, _dal.SalesOrderLine_IsCheckedInServiceContractReqSummary.Get(ConsignmentClientID:=order.ClientID).Data.Rows.Count)
+    Assert.Equal("Checked In", _dal.SalesOrderLine.Get(line.ReturnValue).GetSingleValue(Of String)(Silos.SalesOrderLine.Fields.ASSETSTATUSNAME, True))
   End Sub
 
   <Fact>
@@ -233,11 +243,18 @@ Public Class AssetFlowTests
   <Fact>
   Public Sub AssetCheckedInWithoutItsRequiredPhotoIsCheckInPhotoReq()
     Dim contract = _dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "AF photo", Nothing, False, Nothing, True)
-    CheckIn("AF-PHOTO", contract.ReturnValue, isCheckInPhotoReq:=True)
+    Dim placed = CheckIn("AF-PHOTO", contract.ReturnValue, NewOrder(_db, "AF photo owner").SalesOrderID, isCheckInPhotoReq:=True)
     Dim asset = _dal.Asset_SimpleSearch.Get("AF-PHOTO").Data.Rows(0)
     Assert.True(asset.Field(Of Boolean)(Silos.Asset_SimpleSearch.Fields.ISCHECKINPHOTOREQ))
-    Dim status = _dal.Asset.Get(asset.Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)).Data.Rows(0).Field(Of Integer?)(Silos.Asset.Fields.ASSETSTATUSID)
-    Assert.Equal(24, status) ' Checked In Photo Req
+    Dim row = _dal.Asset.Get(asset.Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)).Data.Rows(0)
+    Assert.Equal(24, row.Field(Of Integer?)(Silos.Asset.Fields.ASSETSTATUSID)) ' Checked In Photo Req
+    Assert.Equal(9, row.Field(Of Integer?)(Silos.Asset.Fields.PROVISIONALSTATUSID)) ' Take Check In Photo: Checked In once taken
+    Dim listed = _dal.SalesOrderLine_MissingFileRefID.Get(AssetSerialNo:="AF-PHOTO").Data.Rows.Cast(Of DataRow).Single()
+    Assert.NotNull(listed.Field(Of String)(Silos.SalesOrderLine_MissingFileRefID.Fields.OWNERCLIENTNAME))
+
+    Dim noPhoto = _dal.SalesOrderLine_CheckInPhoto.Execute(Nothing, placed.LineID, "C" & placed.CageID, "1")
+    Assert.False(noPhoto.Success)
+    Assert.Contains("Check In Photo", noPhoto.UserErrorMessage)
   End Sub
 
   ''' <summary>A pre-checked-in item takes its packet's client and return reason; checking it in counts it Checked In on
@@ -268,7 +285,9 @@ Public Class AssetFlowTests
   <Fact>
   Public Sub ChangedSerialNoIsTheAssetsAndAnotherAssetsIsRefused()
     Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
-    Dim placed = CheckIn("AF-SER-" & tag)
+    Dim contract = _dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "AF serial " & tag, Nothing, False, Nothing, True)
+    Assert.True(_dal.ServiceItem.Save(contract.ReturnValue, Nothing, "Visual", 1, False, False, False, Nothing, Nothing, True, Nothing).Success)
+    Dim placed = CheckIn("AF-SER-" & tag, contract.ReturnValue)
     CheckIn("AF-OTHER-" & tag)
     Dim assetID = _dal.Asset_SimpleSearch.Get("AF-SER-" & tag).Data.Rows(0).Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)
     Dim refused = _dal.SalesOrderLine_AssetSerialNo.Execute(assetID, "AF-OTHER-" & tag, placed.LineID)
@@ -277,6 +296,8 @@ Public Class AssetFlowTests
     Assert.True(_dal.SalesOrderLine_AssetSerialNo.Execute(assetID, "AF-NEW-" & tag, placed.LineID).Success)
     Assert.Equal("AF-NEW-" & tag, _dal.Asset_Editor.Get(assetID).Data.Rows(0).Field(Of String)(Silos.Asset_Editor.Fields.ASSETSERIALNO))
     Assert.Equal("AF-NEW-" & tag, Scalar(_db, "SELECT AssetSerialNo FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", placed.LineID))
+    Dim stepID = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID).Data.Rows(0).Field(Of Integer)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMID)
+    Assert.Equal("AF-NEW-" & tag, _dal.AssetServiceItem.Get(stepID).GetSingleValue(Of String)(Silos.AssetServiceItem.Fields.ASSETSERIALNO, True))
   End Sub
 
   ''' <summary>An asset destroyed onto a certificate of destruction is locked for destruction on Asset Details, so Undo
@@ -290,6 +311,53 @@ Public Class AssetFlowTests
     Assert.True(destroyed.Success, destroyed.ExtendedErrorMessage)
     Dim assetID = _dal.Asset_SimpleSearch.Get("AF-DC-" & tag).Data.Rows(0).Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)
     Assert.True(_dal.Asset_Editor.Get(assetID).Data.Rows(0).Field(Of Boolean)(Silos.Asset_Editor.Fields.ISDESTRUCTIONLOCKED))
+  End Sub
+
+  ''' <summary>The asset screens' status drop-downs offer the statuses their flags name (Assets, Dispatch Approval,
+  ''' Batch Destruction Approval, Service Contract Transfer, Add Stock Cage).</summary>
+  <Fact>
+  Public Sub AssetStatusDropDownsOfferTheStatusesTheirFlagsName()
+    Dim ids = Function(r As Framework.CacheItem) r.Data.Rows.Cast(Of DataRow).Select(Function(x) x.Field(Of Integer)(Silos.AssetStatus.Fields.ASSETSTATUSID)).ToList()
+    Dim checkedIn = ids(_dal.AssetStatus.Get(Nothing, False, True, False, False, False, False, False))
+    Assert.Contains(6, checkedIn) : Assert.DoesNotContain(17, checkedIn) : Assert.DoesNotContain(2, checkedIn)
+    Dim inStock = ids(_dal.AssetStatus.Get(Nothing, False, False, True, True, False, False, False))
+    Assert.Contains(18, inStock) : Assert.DoesNotContain(6, inStock)
+    Dim transfer = ids(_dal.AssetStatus.Get(Nothing, True, False, False, False, False, False, False))
+    Assert.Contains(9, transfer) : Assert.DoesNotContain(7, transfer)
+    Dim dispatch = ids(_dal.AssetStatus.Get(Nothing, False, False, False, False, True, False, False))
+    Assert.Contains(15, dispatch) : Assert.DoesNotContain(18, dispatch)
+    Dim destruction = ids(_dal.AssetStatus.Get(Nothing, False, False, False, False, False, True, False))
+    Assert.Contains(26, destruction) : Assert.DoesNotContain(8, destruction)
+    Assert.Equal({20}, ids(_dal.AssetStatus.Get(Nothing, False, False, False, False, False, False, True)))
+  End Sub
+
+  ''' <summary>A checked-in line opened again in Asset Check In shows what its contract requires and the serials kept on
+  ''' its asset; Dispatch Order Pick and Take Check In Photo read its cage and whether it is a gas regulator.</summary>
+  <Fact>
+  Public Sub CheckedInLineKeepsItsContractsRequirementsAndAssetSerials()
+    Dim contract = _dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "AF editor", Nothing, False, Nothing, True)
+    Assert.True(_dal.ServiceContract_CheckIn.Save(contract.ReturnValue, True, False, True, False, False, True, False, False, True,
+                                                  False, False, False, False, False, True, False).Success)
+    Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Dim cage = _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1)
+    Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.ReturnValue, AssetSerialNo:="AF-EDIT", AssetTypeID:=2,
+                                                   ServiceContractID:=contract.ReturnValue, ModuleSerialNo:="MOD-1",
+                                                   StockCageStockLocationName:="C" & cage.ReturnValue, StockLayerStockLocationName:="1")
+    Assert.True(line.Success, line.ExtendedErrorMessage)
+    Assert.True(_dal.SalesOrder_CalcTotals.Execute(order.ReturnValue, Nothing, Nothing, Nothing, False, Nothing).Success)
+
+    Dim editor = _dal.SalesOrderLine_CheckInEditor.Get(line.ReturnValue).Data.Rows(0)
+    Assert.True(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISASSETMODELREQ))
+    Assert.True(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISLABELCLIENTREQ))
+    Assert.True(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISAUTODESTRUCTIONAPPROVEDONCHECKIN))
+    Assert.True(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISMANUFACTUREYEARREQ))
+    Assert.True(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISSIMRECOVERYATDESTRUCTION))
+    Assert.False(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISBADGECLIENTREQ))
+    Assert.Equal("MOD-1", editor.Field(Of String)(Silos.SalesOrderLine_CheckInEditor.Fields.MODULESERIALNO))
+    Assert.True(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISGASREGULATOR))
+    Dim row = _dal.SalesOrderLine.Get(line.ReturnValue).Data.Rows(0)
+    Assert.True(row.Field(Of Boolean)(Silos.SalesOrderLine.Fields.ISGASREGULATOR))
+    Assert.Equal("C" & cage.ReturnValue, row.Field(Of String)(Silos.SalesOrderLine.Fields.PARENTSTOCKLOCATIONFULLNAME))
   End Sub
 
 End Class

@@ -97,32 +97,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/Asset
-CREATE TYPE dbo."usp_getasset_row" AS ("assetid" integer, "consignmentclientname" text, "ownerclientname" text, "salesorderlineid" integer, "salesorderid" integer, "assetmodelname" text, "assettypename" text, "assetstatusid" integer, "servicecontractfullname" text, "provisionalstatusid" integer, "consignmentclientid" integer, "modelgroupname" text, "locationid" integer, "workflowtypename" text, "criticalfailurecategoryname" text, "workflowtypetrafficlightid" integer, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getasset"("assetid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getasset_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."salesorderlineid",
-           t."salesorderid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."assetstatusid",
-           t."servicecontractfullname",
-           t."provisionalstatusid",
-           t."consignmentclientid",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           t."locationid",
-           (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."workflowtypetrafficlightid",
-           t."isgasregulator"
-    FROM dbo."asset" t
-    WHERE ($1 IS NULL OR t."assetid" = $1)
-    ORDER BY t."assetid"
-$$;
-
--- Silos/Asset
 CREATE FUNCTION dbo."usp_saveasset"(INOUT "assetid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "moduleserialno" text DEFAULT NULL, "manufacturerserialno" text DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -312,20 +286,6 @@ BEGIN
     END IF;
 END $$;
 
--- Silos/AssetCheckIn_ByUniqueIdentifier
-CREATE TYPE dbo."usp_getassetcheckin_byuniqueidentifier_row" AS ("assetcheckinid" integer, "consignmentclientid" integer, "uniqueidentifier" text, "iscomplete" boolean, "salesorderlineid" integer);
-CREATE FUNCTION dbo."usp_getassetcheckin_byuniqueidentifier"("uniqueidentifier" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetcheckin_byuniqueidentifier_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetcheckinid",
-           t."consignmentclientid",
-           t."uniqueidentifier",
-           t."iscomplete",
-           t."salesorderlineid"
-    FROM dbo."assetcheckin" t
-    WHERE ($1 IS NULL OR upper(t."uniqueidentifier") = upper($1))
-    ORDER BY t."assetcheckinid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetCheckInFile
 -- ----------------------------------------------------------------------------------------------------
@@ -379,33 +339,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- AssetModel
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/AssetModel
-CREATE TYPE dbo."usp_getassetmodel_row" AS ("assetmodelid" integer, "assettypeid" integer, "assetmodelname" text, "hasmoduleserialno" boolean, "hasassettypemoduleserialno" boolean, "isactive" boolean, "assetmodeltext" text, "manufacturermodelcount" integer, "hazardgroupid" integer, "smartmetergroupid" integer, "hassmartmetergroup" boolean, "hazardgroupname" text, "smartmetergroupname" text, "assettypename" text);
-CREATE FUNCTION dbo."usp_getassetmodel"("assettypeid" integer DEFAULT NULL, "assetmodelname" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetmodel_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."assettypeid",
-           t."assetmodelname",
-           t."hasmoduleserialno",
-           t."hasassettypemoduleserialno",
-           t."isactive",
-           t."assetmodeltext",
-           (SELECT count(*)::int FROM dbo."manufacturermodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."hazardgroupid",
-           t."smartmetergroupid",
-           t."hassmartmetergroup",
-           (SELECT x."hazardgroupname" FROM dbo."hazardgroup" x WHERE x."hazardgroupid" = t."hazardgroupid"),
-           (SELECT x."smartmetergroupname" FROM dbo."smartmetergroup" x WHERE x."smartmetergroupid" = t."smartmetergroupid"),
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid")
-    FROM dbo."assetmodel" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-      AND ($2 IS NULL OR upper(t."assetmodelname") = upper($2))
-      AND (NOT coalesce($3, false) OR t."isactive")
-      AND ($4 IS NULL OR t."hazardgroupid" = $4)
-      AND ($5 IS NULL OR t."smartmetergroupid" = $5)
-    ORDER BY t."assetmodelid"
-$$;
 
 -- Silos/AssetModel
 CREATE FUNCTION dbo."usp_saveassetmodel"(INOUT "assetmodelid" integer DEFAULT NULL, "assetmodelname" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "hasmoduleserialno" boolean DEFAULT NULL, "isactive" boolean DEFAULT NULL, "assetmodeltext" text DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL)
@@ -588,26 +521,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 
--- Silos/AssetServiceItem_List
-CREATE TYPE dbo."usp_getassetserviceitem_list_row" AS ("assetserviceitemid" integer, "trafficlightid" integer, "serviceitemtypeid" integer, "salesorderlineid" integer, "assetserviceitemstatusname" text, "serviceitemfullname" text, "compositefailurecode" text, "assetservicefilecount" integer, "canhaveassetservicefile" boolean, "processedtext" text, "resultstext" text);
-CREATE FUNCTION dbo."usp_getassetserviceitem_list"("serviceitemtypeid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetserviceitem_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserviceitemid",
-           t."trafficlightid",
-           t."serviceitemtypeid",
-           t."salesorderlineid",
-           t."assetserviceitemstatusname",
-           t."serviceitemfullname",
-           t."compositefailurecode",
-           (SELECT count(*)::int FROM dbo."assetservicefile" x WHERE x."assetserviceitemid" = t."assetserviceitemid"),
-           t."canhaveassetservicefile",
-           t."processedtext",
-           t."resultstext"
-    FROM dbo."assetserviceitem" t
-    WHERE ($2 IS NULL OR t."salesorderlineid" = $2)
-    ORDER BY t."assetserviceitemid"
-$$;
-
 -- Silos/AssetServiceItem_Refresh
 CREATE FUNCTION dbo."usp_processassetserviceitem_refresh"("servicecontractid" integer DEFAULT NULL, "serviceitemid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -634,27 +547,6 @@ $$;
 -- AssetStatus
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/AssetStatus
-CREATE TYPE dbo."usp_getassetstatus_row" AS ("assetstatusid" integer, "assetstatusname" text, "trafficlightid" integer, "canbeservicecontracttransfer" boolean, "isallcheckedinandnottransferred" boolean, "isallinstock" boolean, "isnotcomposite" boolean, "canbedispatchapproval" boolean, "compositecanbedestructionapproval" boolean, "isallcriticalfailwithwarranty" boolean, "ischeckedinservicecontractreq" boolean, "isallrepatasset" boolean);
-CREATE FUNCTION dbo."usp_getassetstatus"("assetstatusid" integer DEFAULT NULL, "canbeservicecontracttransfer" boolean DEFAULT NULL, "isallcheckedinandnottransferred" boolean DEFAULT NULL, "isallinstock" boolean DEFAULT NULL, "isnotcomposite" boolean DEFAULT NULL, "canbedispatchapproval" boolean DEFAULT NULL, "compositecanbedestructionapproval" boolean DEFAULT NULL, "isallrepatasset" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetstatus_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetstatusid",
-           t."assetstatusname",
-           t."trafficlightid",
-           t."canbeservicecontracttransfer",
-           t."isallcheckedinandnottransferred",
-           t."isallinstock",
-           t."isnotcomposite",
-           t."canbedispatchapproval",
-           t."compositecanbedestructionapproval",
-           t."isallcriticalfailwithwarranty",
-           t."ischeckedinservicecontractreq",
-           t."isallrepatasset"
-    FROM dbo."assetstatus" t
-    WHERE ($1 IS NULL OR t."assetstatusid" = $1)
-    ORDER BY t."assetstatusid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetStatusHistory
 -- ----------------------------------------------------------------------------------------------------
@@ -662,23 +554,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- AssetStorage
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/AssetStorage
-CREATE TYPE dbo."usp_getassetstorage_row" AS ("assetstorageid" integer, "enddate" date, "salesorderlineid" integer, "startdate" date, "lastupdatedtext" text, "addedtext" text, "assetstoragedays" integer, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getassetstorage"("salesorderlineid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetstorage_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetstorageid",
-           t."enddate",
-           t."salesorderlineid",
-           t."startdate",
-           t."lastupdatedtext",
-           t."addedtext",
-           t."assetstoragedays",
-           t."trafficlightid"
-    FROM dbo."assetstorage" t
-    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
-    ORDER BY t."assetstorageid"
-$$;
 
 -- Silos/AssetStorage
 CREATE FUNCTION dbo."usp_saveassetstorage"(INOUT "assetstorageid" integer DEFAULT NULL, "enddate" date DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "startdate" date DEFAULT NULL)
@@ -890,33 +765,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ClientAssetModel
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientAssetModel
-CREATE TYPE dbo."usp_getclientassetmodel_row" AS ("assetmodelid" integer, "clientassetmodelid" integer, "clientid" integer, "maxassetperstocklayer" integer, "assettypeid" integer, "lastupdatedtext" text);
-CREATE FUNCTION dbo."usp_getclientassetmodel"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientassetmodel_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."clientassetmodelid",
-           t."clientid",
-           t."maxassetperstocklayer",
-           t."assettypeid",
-           t."lastupdatedtext"
-    FROM dbo."clientassetmodel" t
-    WHERE ($1 IS NULL OR t."clientid" = $1)
-    ORDER BY t."clientassetmodelid"
-$$;
-
--- Silos/ClientAssetModel
-CREATE FUNCTION dbo."usp_saveclientassetmodel"("assetmodelid" integer DEFAULT NULL, INOUT "clientassetmodelid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "maxassetperstocklayer" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."clientassetmodel" AS t ("assetmodelid", "clientid", "maxassetperstocklayer") VALUES ($1, $3, $4) RETURNING t."clientassetmodelid" INTO "usp_saveclientassetmodel"."clientassetmodelid";
-    ELSE
-        UPDATE dbo."clientassetmodel" AS t SET "assetmodelid" = $1, "clientid" = $3, "maxassetperstocklayer" = $4 WHERE t."clientassetmodelid" = $2;
-    END IF;
-END $$;
 
 -- Silos/ClientAssetModel
 CREATE FUNCTION dbo."usp_deleteclientassetmodel"("clientassetmodelid" integer DEFAULT NULL)
@@ -3419,17 +3267,6 @@ $$;
 -- ManufactureYear
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ManufactureYear
-CREATE TYPE dbo."usp_getmanufactureyear_row" AS ("manufactureyear" integer, "manufactureyeartext" text, "isnotunknown" boolean);
-CREATE FUNCTION dbo."usp_getmanufactureyear"("isnotunknown" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getmanufactureyear_row" LANGUAGE sql STABLE AS $$
-    SELECT t."manufactureyear",
-           t."manufactureyeartext",
-           t."isnotunknown"
-    FROM dbo."manufactureyear" t
-    ORDER BY t."manufactureyearid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- Manufacturer
 -- ----------------------------------------------------------------------------------------------------
@@ -4370,50 +4207,6 @@ END $$;
 -- SalesOrderLine
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/SalesOrderLine
-CREATE TYPE dbo."usp_getsalesorderline_row" AS ("assetserialno" text, "salesorderid" integer, "salesorderlineid" integer, "assetid" integer, "assetstatusname" text, "consignmentclientid" integer, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "originalassetmodelid" integer, "originalassettypeid" integer, "originalmanufacturerid" integer, "originalmanufactureyear" integer, "clientpalletref" text, "originalservicecontractid" integer, "suggestedownerclientid" integer, "assetmodelname" text, "assettypename" text, "consignmentclientname" text, "dispatchorderid" integer, "dispatchordernotext" text, "hascheckinphoto" boolean, "ownerclientname" text, "servicecontractfullname" text, "stockcagestocklocationid" integer, "trafficlightid" integer, "isassetdispatchorderavailabletoprocess" boolean, "isrepatriation" boolean, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "modelgroupname" text, "returnreasonname" text, "locationid" integer, "parentstocklocationfullname" text, "stocklocationfullname" text, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline"("salesorderlineid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."assetid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."consignmentclientid",
-           t."stockcagestocklocationname",
-           t."stocklayerstocklocationname",
-           t."originalassetmodelid",
-           t."originalassettypeid",
-           t."originalmanufacturerid",
-           t."originalmanufactureyear",
-           t."clientpalletref",
-           t."originalservicecontractid",
-           t."suggestedownerclientid",
-           t."assetmodelname",
-           t."assettypename",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatchorderid",
-           t."dispatchordernotext",
-           t."hascheckinphoto",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."servicecontractfullname",
-           t."stockcagestocklocationid",
-           t."trafficlightid",
-           t."isassetdispatchorderavailabletoprocess",
-           t."isrepatriation",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."stocklayerstocklocationfullname",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."locationid",
-           t."parentstocklocationfullname",
-           t."stocklocationfullname",
-           t."isgasregulator"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_AdditionalAsset_ReportList
 CREATE TYPE dbo."usp_getsalesorderline_additionalasset_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_additionalasset_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
@@ -4425,37 +4218,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_additionalasset_reportlist_row" LANGUAG
            t."totalassetcount"
     FROM dbo."salesorderline" t
     WHERE ($3 IS NULL OR t."salesorderid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_AssetSerialNoList
-CREATE TYPE dbo."usp_getsalesorderline_assetserialnolist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "hasassetid" integer, "manufacturername" text, "manufactureyear" integer, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "ownerclientname" text, "salesorderid" integer, "salesorderno" integer, "salesorderlineid" integer, "originalservicecontractfullname" text, "servicecontractfullname" text, "checkedindate" date, "suggestedownerclientname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_assetserialnolist"("assetserialno" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_assetserialnolist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetmodelname",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypename",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."hasassetid",
-           t."manufacturername",
-           t."manufactureyear",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."originalassetmodelid"),
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."originalassettypeid"),
-           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."originalmanufacturerid"),
-           t."originalmanufactureyear",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."salesorderid",
-           t."salesorderno",
-           t."salesorderlineid",
-           t."originalservicecontractfullname",
-           t."servicecontractfullname",
-           t."checkedindate",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."suggestedownerclientid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR upper(t."assetserialno") = upper($1))
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -4536,72 +4298,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderLine_CheckInDuplicate', NULL, '@AssetModelName=' || coalesce($1::text, 'NULL') || ', ' || '@AssetSerialNo=' || coalesce($2::text, 'NULL') || ', ' || '@AssetTypeName=' || coalesce($3::text, 'NULL') || ', ' || '@BadgeClientName=' || coalesce($4::text, 'NULL') || ', ' || '@DuplicateText=' || coalesce($5::text, 'NULL') || ', ' || '@LabelClientName=' || coalesce($6::text, 'NULL') || ', ' || '@ManufacturerName=' || coalesce($7::text, 'NULL') || ', ' || '@ManufactureYear=' || coalesce($8::text, 'NULL') || ', ' || '@SalesOrderNo=' || coalesce($9::text, 'NULL') || ', ' || '@CheckedInDateTime=' || coalesce($10::text, 'NULL') || ', ' || '@NoOfCaps=' || coalesce($11::text, 'NULL') || ', ' || '@AssetID=' || coalesce($12::text, 'NULL') || ', ' || '@ManufacturerSerialNo=' || coalesce($13::text, 'NULL') || ', ' || '@ModuleSerialNo=' || coalesce($14::text, 'NULL'));
 END $$;
-
--- Silos/SalesOrderLine_CheckInEditor
-CREATE TYPE dbo."usp_getsalesorderline_checkineditor_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assettypeid" integer, "badgeclientid" integer, "consignmentclientid" integer, "deliverypalletlocationid" integer, "deliverypalletstocklocationid" integer, "deliverypalletstocklocationname" text, "ischeckinphotoreq" boolean, "labelclientid" integer, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "noofcaps" integer, "salesorderid" integer, "salesorderlineid" integer, "servicecontractid" integer, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "assetmatchtypename" text, "isautodestructionapprovedoncheckin" boolean, "istriagerefurbishment" boolean, "assetmatchtypeid" integer, "servicecontractfullname" text, "isassetmodelreq" boolean, "isbadgeclientreq" boolean, "islabelclientreq" boolean, "ismanufacturerserialnoreq" boolean, "ismoduleserialnoreq" boolean, "ismanufacturerreq" boolean, "ismanufactureyearreq" boolean, "isnoofcapsreq" boolean, "assetmatchtypetrafficlightid" integer, "isrepatriation" boolean, "modelgroupname" text, "compositeownerclientid" integer, "compositeownerclientname" text, "suggestedownerclientid" integer, "returnreasonid" integer, "cleanatcheckinynanswerid" integer, "isreverserepair" boolean, "repairatcheckinynanswerid" integer, "reverserepairynanswerid" integer, "reverserepairparentassetinstanceid" integer, "assetinstanceid" integer, "consignmentclientname" text, "iscleanatcheckinreq" boolean, "isrepairatcheckinreq" boolean, "returnreasonname" text, "workreqatcheckinynanswerid_isyes" text, "duplicatetext" text, "issimrecoveryatdestruction" boolean, "simimeino" text, "simrecoveredynanswerid" integer, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline_checkineditor"("salesorderlineid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_checkineditor_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           t."assetserialno",
-           t."assettypeid",
-           t."badgeclientid",
-           t."consignmentclientid",
-           t."deliverypalletlocationid",
-           t."deliverypalletstocklocationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."deliverypalletstocklocationid"),
-           t."ischeckinphotoreq",
-           t."labelclientid",
-           t."manufacturerid",
-           t."manufacturerserialno",
-           t."manufactureyear",
-           t."moduleserialno",
-           t."noofcaps",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."servicecontractid",
-           t."stockcagestocklocationname",
-           t."stocklayerstocklocationname",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."isautodestructionapprovedoncheckin",
-           t."istriagerefurbishment",
-           t."assetmatchtypeid",
-           t."servicecontractfullname",
-           t."isassetmodelreq",
-           t."isbadgeclientreq",
-           t."islabelclientreq",
-           t."ismanufacturerserialnoreq",
-           t."ismoduleserialnoreq",
-           t."ismanufacturerreq",
-           t."ismanufactureyearreq",
-           t."isnoofcapsreq",
-           t."assetmatchtypetrafficlightid",
-           t."isrepatriation",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           t."compositeownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           t."suggestedownerclientid",
-           t."returnreasonid",
-           t."cleanatcheckinynanswerid",
-           t."isreverserepair",
-           t."repairatcheckinynanswerid",
-           t."reverserepairynanswerid",
-           t."reverserepairparentassetinstanceid",
-           t."assetinstanceid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."iscleanatcheckinreq",
-           t."isrepairatcheckinreq",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."workreqatcheckinynanswerid_isyes",
-           t."duplicatetext",
-           t."issimrecoveryatdestruction",
-           t."simimeino",
-           t."simrecoveredynanswerid",
-           t."isgasregulator"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_CheckedInWebList
 CREATE TYPE dbo."usp_getsalesorderline_checkedinweblist_row" AS ("assetserialno" text, "deliverypalletstocklocationname" text, "salesorderlineid" integer, "trafficlightid" integer, "webuid" integer);

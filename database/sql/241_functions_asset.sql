@@ -123,6 +123,9 @@ CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CheckInPhoto(filerefid integer DEF
         stockcagestocklocationname text DEFAULT NULL, stocklayerstocklocationname text DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 BEGIN
+    IF $1 IS NULL THEN
+        RAISE EXCEPTION '*Please take the Check In Photo';
+    END IF;
     UPDATE dbo.salesorderline x SET filerefid = $1, ischeckinphotoreq = false, checkinphotodate = current_date,
         stockcagestocklocationname = coalesce($3, x.stockcagestocklocationname), stocklayerstocklocationname = coalesce($4, x.stocklayerstocklocationname)
     WHERE x.salesorderlineid = $2;
@@ -157,8 +160,9 @@ BEGIN
     IF $1 IS NULL AND v_cage IS NULL THEN
         RAISE EXCEPTION '*Stock Cage ''%'' does not exist', $3;
     END IF;
-    INSERT INTO dbo.assetstorage (salesorderlineid, assetid, startdate, stockcagestocklocationid, stockcagestocklocationname, locationid)
-    SELECT x.salesorderlineid, x.assetid, current_date, x.stockcagestocklocationid, x.stockcagestocklocationname, x.locationid
+    INSERT INTO dbo.assetstorage (salesorderlineid, assetid, startdate, stockcagestocklocationid, stockcagestocklocationname, locationid, addedtext)
+    SELECT x.salesorderlineid, x.assetid, current_date, x.stockcagestocklocationid, x.stockcagestocklocationname, x.locationid,
+           concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')) -- who started it and when
     FROM dbo.salesorderline x
     WHERE (x.salesorderlineid = $1 OR ($1 IS NULL AND x.stockcagestocklocationid = v_cage AND x.isinstock))
       AND NOT coalesce(x.isinstorage, false);
@@ -177,7 +181,8 @@ BEGIN
     IF $1 IS NULL AND v_cage IS NULL THEN
         RAISE EXCEPTION '*Stock Cage ''%'' does not exist', $3;
     END IF;
-    UPDATE dbo.assetstorage s SET enddate = current_date, assetstoragedays = current_date - s.startdate
+    UPDATE dbo.assetstorage s SET enddate = current_date, assetstoragedays = current_date - s.startdate,
+        lastupdatedtext = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
     WHERE s.enddate IS NULL AND (s.salesorderlineid = $1 OR ($1 IS NULL AND s.salesorderlineid IN
         (SELECT x.salesorderlineid FROM dbo.salesorderline x WHERE x.stockcagestocklocationid = v_cage)));
     GET DIAGNOSTICS assetcount = ROW_COUNT;
@@ -217,7 +222,8 @@ BEGIN
         criticalfailurecategoryid = (SELECT s.failurecategoryid FROM dbo.assetserviceitem s JOIN dbo.failurecategory f ON f.failurecategoryid = s.failurecategoryid
             WHERE s.salesorderlineid = x.salesorderlineid AND f.iscritical ORDER BY s.processeddatetime DESC LIMIT 1)
     WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL;
-    UPDATE dbo.asset a SET assetstatusid = CASE WHEN x.hasprocessingcomplete THEN 15 ELSE a.assetstatusid END,
+    -- a destroyed, dispatched, transferred or approved asset keeps its status
+    UPDATE dbo.asset a SET assetstatusid = CASE WHEN x.hasprocessingcomplete AND a.assetstatusid NOT IN (6, 7, 8, 17, 18) THEN 15 ELSE a.assetstatusid END,
         lastprocesseddatetime = x.processeddatetime, lastprocesseddate = x.processeddatetime::date,
         criticalfailurecategoryid = x.criticalfailurecategoryid
     FROM dbo.salesorderline x WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL AND a.assetid = x.assetid;
@@ -282,19 +288,21 @@ RETURNS SETOF dbo.usp_getassetserviceitem_row LANGUAGE sql STABLE AS $$
 $$;
 
 -- Service Contract Req: the service contract given goes to the line given, else to every checked-in line
--- without one that matches the filters; its asset leaves the "Service Contract Req" status.
+-- without one that matches the filters; the line and its asset leave the "Service Contract Req" status and the line's
+-- totals (its processing steps) follow the contract.
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_ServiceContractID(servicecontractid integer DEFAULT NULL, assetmodelid integer DEFAULT NULL,
         assetserialno text DEFAULT NULL, assettypeid integer DEFAULT NULL, checkedindatefrom date DEFAULT NULL, checkedindateto date DEFAULT NULL,
         consignmentclientid integer DEFAULT NULL, manufacturerid integer DEFAULT NULL, manufactureyearfrom integer DEFAULT NULL,
         manufactureyearto integer DEFAULT NULL, stockcagestocklocationname text DEFAULT NULL, badgeclientid integer DEFAULT NULL,
         labelclientid integer DEFAULT NULL, salesorderlineid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
+DECLARE v_lines integer[]; v_line integer;
 BEGIN
     IF $1 IS NULL THEN
         RAISE EXCEPTION '*Please select a Service Contract';
     END IF;
     WITH lines AS (
-        UPDATE dbo.salesorderline x SET servicecontractid = $1,
+        UPDATE dbo.salesorderline x SET servicecontractid = $1, assetstatusid = CASE WHEN x.assetstatusid = 26 THEN 9 ELSE x.assetstatusid END,
             servicecontractfullname = (SELECT c.servicecontractfullname FROM dbo.servicecontract c WHERE c.servicecontractid = $1)
         WHERE x.checkedindate IS NOT NULL AND (x.salesorderlineid = $14 OR ($14 IS NULL AND x.servicecontractid IS NULL
             AND ($2 IS NULL OR x.assetmodelid = $2) AND ($3 IS NULL OR upper(x.assetserialno) = upper(btrim($3)))
@@ -303,9 +311,13 @@ BEGIN
             AND ($9 IS NULL OR x.manufactureyear >= $9) AND ($10 IS NULL OR x.manufactureyear <= $10)
             AND ($11 IS NULL OR upper(x.stockcagestocklocationname) = upper(btrim($11)))
             AND ($12 IS NULL OR x.badgeclientid = $12) AND ($13 IS NULL OR x.labelclientid = $13)))
-        RETURNING x.assetid)
+        RETURNING x.assetid, x.salesorderlineid), assets AS (
     UPDATE dbo.asset a SET servicecontractid = $1, assetstatusid = CASE WHEN a.assetstatusid = 26 THEN 9 ELSE a.assetstatusid END
-    WHERE a.assetid IN (SELECT l.assetid FROM lines l);
+    WHERE a.assetid IN (SELECT l.assetid FROM lines l))
+    SELECT array_agg(l.salesorderlineid) INTO v_lines FROM lines l;
+    FOREACH v_line IN ARRAY coalesce(v_lines, '{}') LOOP
+        PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderlineid => v_line);
+    END LOOP;
 END $$;
 
 -- Invalid Transfer Req: a client's lines in stock whose service contract is not one of that client's

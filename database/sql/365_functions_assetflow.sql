@@ -28,7 +28,7 @@ END $$;
 
 -- What each asset status stands for (Add Stock Cage lists the statuses of assets in stock, and opens its failure
 -- category for a critical fail with a warranty and its service contract unless the status is "service contract
--- required"); idempotent, by the statuses' names.
+-- required"; the asset lists' status filters offer the statuses their flags name); idempotent, by the statuses' names.
 UPDATE dbo.assetstatus s SET
     isallinstock = s.assetstatusname IN ('Checked In', 'Critical Fail Out Of Warranty', 'Critical Fail In Warranty',
         'Critical Fail Unknown Warranty', 'Visual Test Complete', 'Functional Test Complete', 'Processing Complete', 'Destruction Approved',
@@ -37,11 +37,28 @@ UPDATE dbo.assetstatus s SET
     isnotcomposite = true,
     isallcriticalfailwithwarranty = s.assetstatusname IN ('Critical Fail Out Of Warranty', 'Critical Fail In Warranty', 'Critical Fail Unknown Warranty'),
     ischeckedinservicecontractreq = s.assetstatusname = 'Checked In Service Contract Req',
-    isallrepatasset = s.assetstatusname = 'Repat Asset';
+    isallrepatasset = s.assetstatusname = 'Repat Asset',
+    -- every status of a checked-in asset but Transferred (not the order statuses nor Missing)
+    isallcheckedinandnottransferred = s.assetstatusname NOT IN ('Order Cancelled', 'Order Open', 'Order Confirmed', 'Order Delivered',
+        'Order Scheduled', 'Missing', 'Transferred'),
+    -- what the transfer, dispatch approval and destruction approval lists take: assets in stock, the latter two
+    -- not yet approved for destruction
+    canbeservicecontracttransfer = s.assetstatusname IN ('Checked In', 'Critical Fail Out Of Warranty', 'Critical Fail In Warranty',
+        'Critical Fail Unknown Warranty', 'Visual Test Complete', 'Functional Test Complete', 'Processing Complete', 'Destruction Approved',
+        'Repat Asset', 'Load Test Complete', 'Cleaning Check Complete', 'Checked In Photo Req', 'Critical Fail Non Warranty',
+        'Checked In Service Contract Req', 'Foreign Asset'),
+    canbedispatchapproval = s.assetstatusname IN ('Checked In', 'Critical Fail Out Of Warranty', 'Critical Fail In Warranty',
+        'Critical Fail Unknown Warranty', 'Visual Test Complete', 'Functional Test Complete', 'Processing Complete',
+        'Repat Asset', 'Load Test Complete', 'Cleaning Check Complete', 'Checked In Photo Req', 'Critical Fail Non Warranty',
+        'Checked In Service Contract Req', 'Foreign Asset'),
+    compositecanbedestructionapproval = s.assetstatusname IN ('Checked In', 'Critical Fail Out Of Warranty', 'Critical Fail In Warranty',
+        'Critical Fail Unknown Warranty', 'Visual Test Complete', 'Functional Test Complete', 'Processing Complete',
+        'Repat Asset', 'Load Test Complete', 'Cleaning Check Complete', 'Checked In Photo Req', 'Critical Fail Non Warranty',
+        'Checked In Service Contract Req', 'Foreign Asset');
 
 -- Check In Photo Req (Silos/SalesOrderLine_MissingFileRefID): the checked-in lines in stock without the check-in
 -- photo their service contract requires, checked in between the dates given, with the filters given; the photo
--- taken leaves the list.
+-- taken leaves the list. The owner is the line's owner, else the one its totals worked out (as the asset's).
 CREATE TYPE dbo."usp_getsalesorderline_missingfilerefid_row" AS ("assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "labelclientname" text, "manufacturerid" integer, "manufacturername" text, "ownerclientid" integer, "ownerclientname" text, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text, "checkedindate" date, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "locationid" integer, "stocklayerstocklocationfullname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_missingfilerefid"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "checkedindatefrom" date DEFAULT NULL, "checkedindateto" date DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "stocklayerstocklocationname" text DEFAULT NULL, "locationid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_missingfilerefid_row" LANGUAGE sql STABLE AS $$
@@ -59,8 +76,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_missingfilerefid_row" LANGUAGE sql STAB
            t."labelclientname",
            t."manufacturerid",
            t."manufacturername",
-           t."ownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
+           coalesce(t."ownerclientid", t."compositeownerclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = coalesce(t."ownerclientid", t."compositeownerclientid")),
            t."salesorderlineid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
            t."trafficlightid",
@@ -77,7 +94,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_missingfilerefid_row" LANGUAGE sql STAB
       AND ($4 IS NULL OR t."assettypeid" = $4)
       AND ($5 IS NULL OR t."consignmentclientid" = $5)
       AND ($6 IS NULL OR t."manufacturerid" = $6)
-      AND ($7 IS NULL OR t."ownerclientid" = $7)
+      AND ($7 IS NULL OR coalesce(t."ownerclientid", t."compositeownerclientid") = $7)
       AND ($10 IS NULL OR upper(t."stockcagestocklocationname") = upper($10))
       AND ($11 IS NULL OR upper(t."stocklayerstocklocationname") = upper($11))
       AND ($12 IS NULL OR t."locationid" = $12)

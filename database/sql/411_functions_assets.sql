@@ -1,5 +1,5 @@
--- Asset Details → Change Serial No (Silos/SalesOrderLine_AssetSerialNo), written by hand: the line and its asset take the
--- new serial, unless another asset has it. The screen recalculates the line afterwards.
+-- Asset Details → Change Serial No (Silos/SalesOrderLine_AssetSerialNo), written by hand: the line, its asset and its
+-- processing steps take the new serial, unless another asset has it. The screen recalculates the line afterwards.
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_AssetSerialNo(AssetID integer DEFAULT NULL, NewAssetSerialNo text DEFAULT NULL,
         INOUT SalesOrderLineID integer DEFAULT NULL, IsIgnoreIsInStock boolean DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -10,4 +10,5 @@ BEGIN
     END IF;
     UPDATE dbo.salesorderline l SET assetserialno = btrim($2) WHERE l.salesorderlineid = $3;
     UPDATE dbo.asset a SET assetserialno = btrim($2) WHERE a.assetid = v_asset;
+    UPDATE dbo.assetserviceitem s SET assetserialno = btrim($2) WHERE s.salesorderlineid = $3; -- its processing steps
 END $$;
