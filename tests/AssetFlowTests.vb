@@ -313,6 +313,28 @@ Public Class AssetFlowTests
     Assert.True(_dal.Asset_Editor.Get(assetID).Data.Rows(0).Field(Of Boolean)(Silos.Asset_Editor.Fields.ISDESTRUCTIONLOCKED))
   End Sub
 
+  ''' <summary>A SIM recovered at destruction is on Recovered SIM IMEI on its destroyed date, and the client's imported SIM
+  ''' IMEI number it carries is used by that asset (SIM IMEI Numbers' Used Only / Unused Only and dates).</summary>
+  <Fact>
+  Public Sub SimRecoveredAtDestructionIsListedAndTheClientsSimIsUsed()
+    Dim order = NewOrder(_db, "AF SIM")
+    Dim placed = CheckIn("AF-SIM", Nothing, order.SalesOrderID)
+    Assert.True(_dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderLineID:=placed.LineID).Success)
+    Dim destroyed = _dal.SalesOrderLine_Destroy.Execute(placed.LineID, False, Nothing, False, "AF-IMEI-1", 4) ' SIM Recovered? Yes
+    Assert.True(destroyed.Success, destroyed.ExtendedErrorMessage)
+    Scalar(_db, "INSERT INTO dbo.ClientSIMIMEI (ClientID, SIMIMEINo) VALUES (@p0, 'AF-IMEI-1'), (@p0, 'AF-IMEI-2')", order.ClientID)
+
+    Dim recovered = _dal.SIMIMEI_RecoveryList.Get("AF-IMEI", Nothing, Nothing, order.ClientID).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal(Date.Today, recovered.Field(Of Date)(Silos.SIMIMEI_RecoveryList.Fields.RECOVERYDATE))
+    Assert.Empty(_dal.SIMIMEI_RecoveryList.Get(Nothing, Date.Today.AddDays(1), Nothing, order.ClientID).Data.Rows)
+    Dim used = _dal.ClientSIMIMEI.Get(Nothing, Nothing, order.ClientID, True, False, Nothing).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal("AF-SIM", used.Field(Of String)(Silos.ClientSIMIMEI.Fields.ASSETSERIALNO))
+    Assert.Equal(Date.Today, used.Field(Of Date)(Silos.ClientSIMIMEI.Fields.USEDDATE))
+    Dim unused = _dal.ClientSIMIMEI.Get(Nothing, Nothing, order.ClientID, False, True, Nothing).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal("AF-IMEI-2", unused.Field(Of String)(Silos.ClientSIMIMEI.Fields.SIMIMEINO))
+    Assert.Empty(_dal.ClientSIMIMEI.Get(Date.Today.AddDays(1), Nothing, order.ClientID, True, False, Nothing).Data.Rows)
+  End Sub
+
   ''' <summary>The asset screens' status drop-downs offer the statuses their flags name (Assets, Dispatch Approval,
   ''' Batch Destruction Approval, Service Contract Transfer, Add Stock Cage).</summary>
   <Fact>

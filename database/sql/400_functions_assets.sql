@@ -28,7 +28,7 @@ BEGIN
 END $$;
 
 -- Check-in (220) of a serial with an unused pre-check-in item of the order's client: the line takes the item's return
--- reason and work answer (a Yes needs more work), the item becomes Checked In.
+-- reason, packet tracking code and work answer (a Yes needs more work), the item becomes Checked In.
 CREATE FUNCTION dbo.assetprecheckinitem_checkin(salesorderlineid integer) RETURNS void LANGUAGE plpgsql AS $$
 DECLARE i record;
 BEGIN
@@ -36,7 +36,7 @@ BEGIN
     WHERE l.salesorderlineid = $1 AND p.hasunusedprecheckinitem AND (l.consignmentclientid IS NULL OR p.consignmentclientid = l.consignmentclientid)
     ORDER BY p.assetprecheckinitemid DESC LIMIT 1;
     IF NOT FOUND THEN RETURN; END IF;
-    UPDATE dbo.salesorderline l SET returnreasonid = i.returnreasonid, workreqatcheckinynanswerid = i.workreqatcheckinynanswerid,
+    UPDATE dbo.salesorderline l SET returnreasonid = i.returnreasonid, workreqatcheckinynanswerid = i.workreqatcheckinynanswerid, trackingcode = i.trackingcode,
         moreworkreqynanswerid = CASE WHEN i.workreqatcheckinynanswerisyes THEN i.workreqatcheckinynanswerid ELSE l.moreworkreqynanswerid END
     WHERE l.salesorderlineid = $1;
     UPDATE dbo.asset a SET returnreasonid = i.returnreasonid FROM dbo.salesorderline l WHERE l.salesorderlineid = $1 AND a.assetid = l.assetid;

@@ -209,3 +209,61 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetserialnolist_row" LANGUAGE sql STA
     WHERE ($1 IS NULL OR upper(t.assetserialno) = upper(btrim($1)))
     ORDER BY t.salesorderlineid
 $$;
+
+-- Silos/ClientSIMIMEI (Client Details' SIM IMEI Nos and their Excel report): a client's imported SIM IMEI numbers; one is
+-- used once an asset of the client carries it (recorded at processing, check-in or destruction), on the date that line
+-- was processed (else destroyed, else checked in). The dates bound the used date; Is Used / Is Unused keep those; the
+-- search text finds the SIM IMEI no or the serial.
+CREATE TYPE dbo."usp_getclientsimimei_row" AS ("assetid" integer, "assetserialno" text, "clientid" integer, "clientsimimeiid" integer, "isused" boolean, "simimeino" text, "useddate" date, "trafficlightid" integer, "clientname" text, "isunused" boolean);
+CREATE FUNCTION dbo.usp_GetClientSIMIMEI(UsedFromDate date DEFAULT NULL, UsedToDate date DEFAULT NULL, ClientID integer DEFAULT NULL,
+        IsUsed boolean DEFAULT NULL, IsUnused boolean DEFAULT NULL, DBSearchText text DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientsimimei_row" LANGUAGE sql STABLE AS $$
+    SELECT * FROM (
+        SELECT coalesce(u.assetid, t.assetid), coalesce(u.assetserialno, t.assetserialno), t.clientid, t.clientsimimeiid,
+               u.assetid IS NOT NULL AS isused, t.simimeino, u.useddate, t.trafficlightid,
+               (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.clientid), u.assetid IS NULL
+        FROM dbo.clientsimimei t
+        LEFT JOIN LATERAL (SELECT a.assetid, a.assetserialno, coalesce(l.processeddatetime::date, l.destroyeddate, l.checkedindate) AS useddate
+                           FROM dbo.asset a LEFT JOIN dbo.salesorderline l ON l.salesorderlineid = a.salesorderlineid
+                           WHERE upper(coalesce(l.simimeino, a.simimeino)) = upper(t.simimeino)
+                             AND coalesce(l.consignmentclientid, a.consignmentclientid) = t.clientid
+                           ORDER BY a.assetid DESC LIMIT 1) u ON true
+        WHERE ($3 IS NULL OR t.clientid = $3)
+          AND ($6 IS NULL OR upper(t.simimeino) LIKE '%' || upper(btrim($6)) || '%' OR upper(u.assetserialno) LIKE '%' || upper(btrim($6)) || '%')) r
+    WHERE (NOT coalesce($4, false) OR r.isused) AND (NOT coalesce($5, false) OR NOT r.isused)
+      AND ($1 IS NULL OR r.useddate >= $1) AND ($2 IS NULL OR r.useddate <= $2)
+    ORDER BY r.clientsimimeiid
+$$;
+
+-- Silos/SIMIMEI_RecoveryList (SIM IMEI Recovery and its Excel report): the SIMs recovered at destruction, i.e. the
+-- destroyed lines whose asset was recorded with SIM Recovered? Yes and its SIM IMEI no, on their destroyed date; the
+-- dates bound it, the search text finds the SIM IMEI no or the serial.
+CREATE TYPE dbo."usp_getsimimei_recoverylist_row" AS ("assetserialno" text, "consignmentclientid" integer, "consignmentclientname" text, "recoverydate" date, "salesorderlineid" integer, "simimeino" text);
+CREATE FUNCTION dbo.usp_GetSIMIMEI_RecoveryList(DBSearchText text DEFAULT NULL, RecoveryFromDate date DEFAULT NULL, RecoveryToDate date DEFAULT NULL,
+        ConsignmentClientID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsimimei_recoverylist_row" LANGUAGE sql STABLE AS $$
+    SELECT l.assetserialno, l.consignmentclientid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = l.consignmentclientid),
+           l.destroyeddate, l.salesorderlineid, a.simimeino
+    FROM dbo.salesorderline l JOIN dbo.asset a ON a.assetid = l.assetid
+    WHERE l.destroyeddate IS NOT NULL AND a.simrecoveredynanswerid = 4 AND nullif(a.simimeino, '') IS NOT NULL -- YNAnswer Yes
+      AND ($1 IS NULL OR upper(a.simimeino) LIKE '%' || upper(btrim($1)) || '%' OR upper(l.assetserialno) LIKE '%' || upper(btrim($1)) || '%')
+      AND ($2 IS NULL OR l.destroyeddate >= $2) AND ($3 IS NULL OR l.destroyeddate <= $3) AND ($4 IS NULL OR l.consignmentclientid = $4)
+    ORDER BY l.destroyeddate, l.salesorderlineid
+$$;
+
+-- Silos/CalcInStockAsset (the In Stock Asset report): with its asset's line's pre-check-in tracking code and repat
+-- status, and how many of its earlier lines were dispatched.
+CREATE TYPE dbo."usp_getcalcinstockasset_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "handlingunitstocklocationname" text, "locationname" text, "stocklocationstocklocationname" text, "trackingcode" text, "returnreasonname" text, "stocklocationname" text, "thnreportmodelgroupname" text, "assetmatchtypename" text, "assetstatusname" text, "dispatchedsalesorderlinecount" integer, "repatassetstatusname" text, "badgeclientname" text, "compositeownerclientname" text, "manufacturerserialno" text);
+CREATE FUNCTION dbo.usp_GetCalcInStockAsset()
+RETURNS SETOF dbo."usp_getcalcinstockasset_row" LANGUAGE sql STABLE AS $$
+    SELECT t.assetmodelname, t.assetserialno, t.assettypename, t.consignmentclientname, t.handlingunitstocklocationname, t.locationname,
+           t.stocklocationstocklocationname, coalesce(t.trackingcode, l.trackingcode), t.returnreasonname, t.stocklocationname,
+           t.thnreportmodelgroupname, t.assetmatchtypename, t.assetstatusname,
+           coalesce(t.dispatchedsalesorderlinecount, (SELECT count(*)::int FROM dbo.salesorderline x WHERE x.assetid = a.assetid AND x.dispatcheddate IS NOT NULL)),
+           coalesce(t.repatassetstatusname, (SELECT y.repatassetstatusname FROM dbo.repatassetstatus y WHERE y.repatassetstatusid = l.repatassetstatusid)),
+           t.badgeclientname, t.compositeownerclientname, t.manufacturerserialno
+    FROM dbo.calcinstockasset t
+    LEFT JOIN LATERAL (SELECT x.* FROM dbo.asset x WHERE x.assetserialno = t.assetserialno ORDER BY x.assetid DESC LIMIT 1) a ON true
+    LEFT JOIN dbo.salesorderline l ON l.salesorderlineid = a.salesorderlineid
+    ORDER BY t.calcinstockassetid
+$$;
