@@ -335,6 +335,25 @@ Public Class AssetFlowTests
     Assert.Empty(_dal.ClientSIMIMEI.Get(Date.Today.AddDays(1), Nothing, order.ClientID, True, False, Nothing).Data.Rows)
   End Sub
 
+  ''' <summary>Asset Models' rule columns follow the model's asset type (module serial no, smart meter group); Client Details'
+  ''' asset models show the model's type and who saved the row.</summary>
+  <Fact>
+  Public Sub ModelListsTakeTheirAssetTypesRulesAndWhoSavedThem()
+    Dim type = _dal.AssetType.Save(Nothing, "AF type " & Guid.NewGuid().ToString("N").Substring(0, 6), True, Nothing, Nothing, False, False, True)
+    Assert.True(type.Success, type.ExtendedErrorMessage)
+    Dim model = _dal.AssetModel.Save(Nothing, "AF model", type.ReturnValue, False, True, Nothing, Nothing, Nothing)
+    Assert.True(model.Success, model.ExtendedErrorMessage)
+    Dim row = _dal.AssetModel.Get(type.ReturnValue).Data.Rows.Cast(Of DataRow).Single()
+    Assert.True(row.Field(Of Boolean)(Silos.AssetModel.Fields.HASASSETTYPEMODULESERIALNO))
+    Assert.True(row.Field(Of Boolean)(Silos.AssetModel.Fields.HASSMARTMETERGROUP))
+
+    Dim order = NewOrder(_db, "AF client models")
+    Assert.True(_dal.ClientAssetModel.Save(model.ReturnValue, Nothing, order.ClientID, 5).Success)
+    Dim clientModel = _dal.ClientAssetModel.Get(order.ClientID).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal(type.ReturnValue, clientModel.Field(Of Integer?)(Silos.ClientAssetModel.Fields.ASSETTYPEID))
+    Assert.NotNull(clientModel.Field(Of String)(Silos.ClientAssetModel.Fields.LASTUPDATEDTEXT))
+  End Sub
+
   ''' <summary>The asset screens' status drop-downs offer the statuses their flags name (Assets, Dispatch Approval,
   ''' Batch Destruction Approval, Service Contract Transfer, Add Stock Cage).</summary>
   <Fact>

@@ -556,18 +556,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/AssetStorage
-CREATE FUNCTION dbo."usp_saveassetstorage"(INOUT "assetstorageid" integer DEFAULT NULL, "enddate" date DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL, "startdate" date DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."assetstorage" AS t ("enddate", "salesorderlineid", "startdate") VALUES ($2, $3, $4) RETURNING t."assetstorageid" INTO "usp_saveassetstorage"."assetstorageid";
-    ELSE
-        UPDATE dbo."assetstorage" AS t SET "enddate" = $2, "salesorderlineid" = $3, "startdate" = $4 WHERE t."assetstorageid" = $1;
-    END IF;
-END $$;
-
--- Silos/AssetStorage
 CREATE FUNCTION dbo."usp_deleteassetstorage"("assetstorageid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column

@@ -124,6 +124,23 @@ RETURNS SETOF dbo."usp_getassetstorage_row" LANGUAGE sql STABLE AS $$
     ORDER BY t.assetstorageid
 $$;
 
+-- Asset Details' storage grid: a storage typed in records who added it; every save who last changed it and its days.
+CREATE FUNCTION dbo.usp_SaveAssetStorage(INOUT AssetStorageID integer DEFAULT NULL, EndDate date DEFAULT NULL, SalesOrderLineID integer DEFAULT NULL,
+        StartDate date DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF $1 IS NULL OR $1 = 0 THEN
+        INSERT INTO dbo.assetstorage AS t (salesorderlineid, addedtext, assetid, locationid, stockcagestocklocationid, stockcagestocklocationname)
+        SELECT $3, concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')), x.assetid, x.locationid,
+               x.stockcagestocklocationid, x.stockcagestocklocationname
+        FROM (SELECT 1) one LEFT JOIN dbo.salesorderline x ON x.salesorderlineid = $3
+        RETURNING t.assetstorageid INTO usp_SaveAssetStorage.AssetStorageID;
+    END IF;
+    UPDATE dbo.assetstorage AS t SET enddate = $2, salesorderlineid = $3, startdate = $4, assetstoragedays = $2 - $4,
+        lastupdatedtext = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    WHERE t.assetstorageid = usp_SaveAssetStorage.AssetStorageID;
+END $$;
+
 -- Silos/ManufactureYear (the Year of Manufacture drop-downs): each year as its text; IsNotUnknown keeps the known years.
 CREATE TYPE dbo."usp_getmanufactureyear_row" AS ("manufactureyear" integer, "manufactureyeartext" text, "isnotunknown" boolean);
 CREATE FUNCTION dbo.usp_GetManufactureYear(IsNotUnknown boolean DEFAULT NULL)
