@@ -79,7 +79,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_checkineditor_row" LANGUAGE sql STABLE 
            coalesce(c.isautodestructionapprovedoncheckin, false), coalesce(c.istriagerefurbishment, false), t.assetmatchtypeid,
            t.servicecontractfullname, coalesce(c.isassetmodelreq, false), coalesce(c.isbadgeclientreq, false),
            coalesce(c.islabelclientreq, false), coalesce(c.ismanufacturerserialnoreq, false), coalesce(c.ismoduleserialnoreq, false),
-           coalesce(c.ismanufacturerreq, false), coalesce(c.ismanufactureyearreq, false), t.isnoofcapsreq, t.assetmatchtypetrafficlightid,
+           coalesce(c.ismanufacturerreq, false), coalesce(c.ismanufactureyearreq, false), t.isnoofcapsreq,
+           coalesce(t.assetmatchtypetrafficlightid, t.assetmatchtypeid), -- the match type's colour, as usp_GetSalesOrderLine_AssetMatchTypeID gives it
            t.isrepatriation, (SELECT x.modelgroupname FROM dbo.modelgroup x WHERE x.modelgroupid = t.modelgroupid),
            t.compositeownerclientid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.compositeownerclientid),
            t.suggestedownerclientid, t.returnreasonid, t.cleanatcheckinynanswerid,
