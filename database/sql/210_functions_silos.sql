@@ -427,17 +427,6 @@ BEGIN
     DELETE FROM dbo."assetmodel" t WHERE t."assetmodelid" = $1;
 END $$;
 
--- Silos/AssetModel_ByServiceContract
-CREATE TYPE dbo."usp_getassetmodel_byservicecontract_row" AS ("assetmodelid" integer, "assetmodelname" text, "servicecontractid" integer);
-CREATE FUNCTION dbo."usp_getassetmodel_byservicecontract"("servicecontractid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassetmodel_byservicecontract_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."assetmodelname",
-           t."servicecontractid"
-    FROM dbo."assetmodel" t
-    ORDER BY t."assetmodelid"
-$$;
-
 -- Silos/AssetModel_ForeignAssetDecisionInProgress
 
 -- Silos/AssetModel_InclAllModels
@@ -608,14 +597,6 @@ RETURNS SETOF dbo."usp_getassetserviceitem_list_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."assetserviceitemid"
 $$;
 
--- Silos/AssetServiceItem_Refresh
-CREATE FUNCTION dbo."usp_processassetserviceitem_refresh"("servicecontractid" integer DEFAULT NULL, "serviceitemid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAssetServiceItem_Refresh', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL') || ', ' || '@ServiceItemID=' || coalesce($2::text, 'NULL') || ', ' || '@SalesOrderLineID=' || coalesce($3::text, 'NULL'));
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- AssetServiceItemStatus
 -- ----------------------------------------------------------------------------------------------------
@@ -703,40 +684,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- AssetType
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/AssetType
-CREATE TYPE dbo."usp_getassettype_row" AS ("assettypeid" integer, "assettypename" text, "hasmoduleserialno" boolean, "addedtext" text, "lastupdatedtext" text, "isnotsystem" boolean, "assettyperef" text, "ewccode" text, "ischeckinphotoreq" boolean, "hassim" boolean, "hassmartmetergroup" boolean, "isreverserepair" boolean, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getassettype"("assettypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getassettype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           t."assettypename",
-           t."hasmoduleserialno",
-           t."addedtext",
-           t."lastupdatedtext",
-           t."isnotsystem",
-           t."assettyperef",
-           t."ewccode",
-           t."ischeckinphotoreq",
-           t."hassim",
-           t."hassmartmetergroup",
-           t."isreverserepair",
-           t."isgasregulator"
-    FROM dbo."assettype" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-    ORDER BY t."assettypeid"
-$$;
-
--- Silos/AssetType
-CREATE FUNCTION dbo."usp_saveassettype"(INOUT "assettypeid" integer DEFAULT NULL, "assettypename" text DEFAULT NULL, "hasmoduleserialno" boolean DEFAULT NULL, "assettyperef" text DEFAULT NULL, "ewccode" text DEFAULT NULL, "ischeckinphotoreq" boolean DEFAULT NULL, "hassim" boolean DEFAULT NULL, "hassmartmetergroup" boolean DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."assettype" AS t ("assettypename", "hasmoduleserialno", "assettyperef", "ewccode", "ischeckinphotoreq", "hassim", "hassmartmetergroup") VALUES ($2, coalesce($3, false), $4, $5, coalesce($6, false), coalesce($7, false), coalesce($8, false)) RETURNING t."assettypeid" INTO "usp_saveassettype"."assettypeid";
-    ELSE
-        UPDATE dbo."assettype" AS t SET "assettypename" = $2, "hasmoduleserialno" = coalesce($3, false), "assettyperef" = $4, "ewccode" = $5, "ischeckinphotoreq" = coalesce($6, false), "hassim" = coalesce($7, false), "hassmartmetergroup" = coalesce($8, false) WHERE t."assettypeid" = $1;
-    END IF;
-END $$;
 
 -- Silos/AssetType
 CREATE FUNCTION dbo."usp_deleteassettype"("assettypeid" integer DEFAULT NULL)
@@ -3057,43 +3004,9 @@ END $$;
 -- FailureType
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/FailureType
-CREATE TYPE dbo."usp_getfailuretype_row" AS ("failuretypeid" integer, "failuretypename" text, "iscritical" boolean);
-CREATE FUNCTION dbo."usp_getfailuretype"("failuretypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getfailuretype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."failuretypeid",
-           t."failuretypename",
-           t."iscritical"
-    FROM dbo."failuretype" t
-    WHERE ($1 IS NULL OR t."failuretypeid" = $1)
-    ORDER BY t."failuretypeid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- FileRef
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/FileRef
-CREATE TYPE dbo."usp_getfileref_row" AS ("filechecksum" text, "fileextension" text, "filename" text, "filerefid" integer, "filesizetext" text, "filesubtypeadminname" text, "filesubtypeid" integer, "contenttype" text, "filesizemb" numeric, "clientid" integer, "iswebaccessible" boolean, "iswebserviceaccessible" boolean, "filestoragename" text);
-CREATE FUNCTION dbo."usp_getfileref"("filerefid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getfileref_row" LANGUAGE sql STABLE AS $$
-    SELECT t."filechecksum",
-           t."fileextension",
-           t."filename",
-           t."filerefid",
-           t."filesizetext",
-           t."filesubtypeadminname",
-           t."filesubtypeid",
-           t."contenttype",
-           t."filesizemb",
-           t."clientid",
-           t."iswebaccessible",
-           t."iswebserviceaccessible",
-           t."filestoragename"
-    FROM dbo."fileref" t
-    WHERE ($1 IS NULL OR t."filerefid" = $1)
-    ORDER BY t."filerefid"
-$$;
 
 -- Silos/FileRef
 CREATE FUNCTION dbo."usp_deletefileref"("filerefid" integer DEFAULT NULL)
@@ -3189,33 +3102,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- Haulier
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/Haulier
-CREATE TYPE dbo."usp_gethaulier_row" AS ("haulierid" integer, "hauliername" text, "hauliertypeid" integer, "isactive" boolean, "lastupdatedtext" text);
-CREATE FUNCTION dbo."usp_gethaulier"("hauliertypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_gethaulier_row" LANGUAGE sql STABLE AS $$
-    SELECT t."haulierid",
-           t."hauliername",
-           t."hauliertypeid",
-           t."isactive",
-           t."lastupdatedtext"
-    FROM dbo."haulier" t
-    WHERE ($1 IS NULL OR t."hauliertypeid" = $1)
-      AND (NOT coalesce($2, false) OR t."isactive")
-    ORDER BY t."haulierid"
-$$;
-
--- Silos/Haulier
-CREATE FUNCTION dbo."usp_savehaulier"(INOUT "haulierid" integer DEFAULT NULL, "hauliername" text DEFAULT NULL, "hauliertypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."haulier" AS t ("hauliername", "hauliertypeid", "isactive") VALUES ($2, $3, coalesce($4, false)) RETURNING t."haulierid" INTO "usp_savehaulier"."haulierid";
-    ELSE
-        UPDATE dbo."haulier" AS t SET "hauliername" = $2, "hauliertypeid" = $3, "isactive" = coalesce($4, false) WHERE t."haulierid" = $1;
-    END IF;
-END $$;
 
 -- Silos/Haulier
 CREATE FUNCTION dbo."usp_deletehaulier"("haulierid" integer DEFAULT NULL)
@@ -3506,33 +3392,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ModelGroup
-CREATE TYPE dbo."usp_getmodelgroup_row" AS ("assetmodelid" integer, "modelgroupid" integer, "modelgroupname" text, "servicecontractid" integer, "assettypeid" integer, "clientid" integer, "isforeignassetmodelgroup" boolean, "isservicecontractmodelgroup" boolean, "isrepatassetmodelgroup" boolean, "isdefault" boolean, "isactive" boolean);
-CREATE FUNCTION dbo."usp_getmodelgroup"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "modelgroupname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "isforeignassetmodelgroup" boolean DEFAULT NULL, "isrepatassetmodelgroup" boolean DEFAULT NULL, "isactive" boolean DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "isservicecontractmodelgroup" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getmodelgroup_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."modelgroupid",
-           t."modelgroupname",
-           t."servicecontractid",
-           t."assettypeid",
-           t."clientid",
-           t."isforeignassetmodelgroup",
-           t."isservicecontractmodelgroup",
-           t."isrepatassetmodelgroup",
-           t."isdefault",
-           t."isactive"
-    FROM dbo."modelgroup" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-      AND ($2 IS NULL OR t."clientid" = $2)
-      AND ($3 IS NULL OR t."modelgroupid" = $3)
-      AND ($4 IS NULL OR upper(t."modelgroupname") = upper($4))
-      AND ($5 IS NULL OR t."servicecontractid" = $5)
-      AND (NOT coalesce($6, false) OR t."isforeignassetmodelgroup")
-      AND (NOT coalesce($7, false) OR t."isrepatassetmodelgroup")
-      AND (NOT coalesce($8, false) OR t."isactive")
-    ORDER BY t."modelgroupid"
-$$;
-
--- Silos/ModelGroup
 CREATE FUNCTION dbo."usp_savemodelgroup"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "modelgroupid" integer DEFAULT NULL, "modelgroupname" text DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "isforeignassetmodelgroup" boolean DEFAULT NULL, "isrepatassetmodelgroup" boolean DEFAULT NULL, "isactive" boolean DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -3551,27 +3410,6 @@ LANGUAGE plpgsql AS $$
 BEGIN
     DELETE FROM dbo."modelgroup" t WHERE t."modelgroupid" = $3;
 END $$;
-
--- Silos/ModelGroup_SimpleList
-CREATE TYPE dbo."usp_getmodelgroup_simplelist_row" AS ("assetmodelid" integer, "assettypeid" integer, "clientid" integer, "consignmentclientid" integer, "isactive" boolean, "modelgroupid" integer, "modelgroupname" text, "ownerclientid" integer, "servicecontractid" integer, "workflowtypeid" integer);
-CREATE FUNCTION dbo."usp_getmodelgroup_simplelist"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getmodelgroup_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."assettypeid",
-           t."clientid",
-           t."consignmentclientid",
-           t."isactive",
-           t."modelgroupid",
-           t."modelgroupname",
-           t."ownerclientid",
-           t."servicecontractid",
-           t."workflowtypeid"
-    FROM dbo."modelgroup" t
-    WHERE ($2 IS NULL OR t."assettypeid" = $2)
-      AND (NOT coalesce($4, false) OR t."isactive")
-      AND ($6 IS NULL OR t."servicecontractid" = $6)
-    ORDER BY t."modelgroupid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ModelGroupItem
@@ -4120,31 +3958,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ReturnReason
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ReturnReason
-CREATE TYPE dbo."usp_getreturnreason_row" AS ("isactive" boolean, "lastupdatedtext" text, "returnreasonid" integer, "returnreasonname" text, "isnotunknown" boolean);
-CREATE FUNCTION dbo."usp_getreturnreason"()
-RETURNS SETOF dbo."usp_getreturnreason_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isactive",
-           t."lastupdatedtext",
-           t."returnreasonid",
-           t."returnreasonname",
-           t."isnotunknown"
-    FROM dbo."returnreason" t
-    ORDER BY t."returnreasonid"
-$$;
-
--- Silos/ReturnReason
-CREATE FUNCTION dbo."usp_savereturnreason"("isactive" boolean DEFAULT NULL, INOUT "returnreasonid" integer DEFAULT NULL, "returnreasonname" text DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."returnreason" AS t ("isactive", "returnreasonname") VALUES (coalesce($1, false), $3) RETURNING t."returnreasonid" INTO "usp_savereturnreason"."returnreasonid";
-    ELSE
-        UPDATE dbo."returnreason" AS t SET "isactive" = coalesce($1, false), "returnreasonname" = $3 WHERE t."returnreasonid" = $2;
-    END IF;
-END $$;
 
 -- Silos/ReturnReason
 CREATE FUNCTION dbo."usp_deletereturnreason"("returnreasonid" integer DEFAULT NULL)
@@ -5313,20 +5126,6 @@ BEGIN
     DELETE FROM dbo."servicecontract" t WHERE t."servicecontractid" = $1;
 END $$;
 
--- Silos/ServiceContract_BySalesOrderID
-CREATE TYPE dbo."usp_getservicecontract_bysalesorderid_row" AS ("assettypeid" integer, "salesorderid" integer, "servicecontractid" integer, "servicecontractname" text, "assetmodelid" integer);
-CREATE FUNCTION dbo."usp_getservicecontract_bysalesorderid"("assettypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontract_bysalesorderid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           t."salesorderid",
-           t."servicecontractid",
-           t."servicecontractname",
-           t."assetmodelid"
-    FROM dbo."servicecontract" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-    ORDER BY t."servicecontractid"
-$$;
-
 -- Silos/ServiceContract_CheckIn
 CREATE FUNCTION dbo."usp_saveservicecontract_checkin"(INOUT "servicecontractid" integer DEFAULT NULL, "isassetmodelreq" boolean DEFAULT NULL, "isbadgeclientreq" boolean DEFAULT NULL, "islabelclientreq" boolean DEFAULT NULL, "ismanufacturerserialnoreq" boolean DEFAULT NULL, "ismoduleserialnoreq" boolean DEFAULT NULL, "isautodestructionapprovedoncheckin" boolean DEFAULT NULL, "ischeckinphotoreq" boolean DEFAULT NULL, "ismanufacturerreq" boolean DEFAULT NULL, "ismanufactureyearreq" boolean DEFAULT NULL, "isdestructionapprovalduringprocessing" boolean DEFAULT NULL, "isautodestructionapprovedonrepatallownerexpired" boolean DEFAULT NULL, "iscannibaliseparts" boolean DEFAULT NULL, "isinservicetesting" boolean DEFAULT NULL, "isrhd" boolean DEFAULT NULL, "issimrecoveryatdestruction" boolean DEFAULT NULL, "isusecase4" boolean DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -5339,36 +5138,6 @@ BEGIN
     END IF;
 END $$;
 
--- Silos/ServiceContract_List
-CREATE TYPE dbo."usp_getservicecontract_list_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "isactive" boolean, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "clientname" text, "trafficlightid" integer, "serviceitemcount" integer, "servicecontractstatusname" text, "isdefault" boolean, "servicecontractref" text, "storeafterdays" integer, "servicecontractassignmentcount" integer, "servicecontractitemactivecount" integer);
-CREATE FUNCTION dbo."usp_getservicecontract_list"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "servicetypeid" integer DEFAULT NULL, "isdefault" boolean DEFAULT NULL, "dbsearchtext" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontract_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           t."isactive",
-           t."servicecontractid",
-           t."servicecontractname",
-           t."servicetypeid",
-           (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."trafficlightid",
-           (SELECT count(*)::int FROM dbo."serviceitem" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."servicecontractstatusname",
-           t."isdefault",
-           t."servicecontractref",
-           t."storeafterdays",
-           (SELECT count(*)::int FROM dbo."servicecontractassignment" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."servicecontractitemactivecount"
-    FROM dbo."servicecontract" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-      AND ($2 IS NULL OR t."clientid" = $2)
-      AND (NOT coalesce($3, false) OR t."isactive")
-      AND ($4 IS NULL OR t."servicetypeid" = $4)
-      AND (NOT coalesce($5, false) OR t."isdefault")
-    ORDER BY t."servicecontractid"
-$$;
-
 -- Silos/ServiceContract_UpdateAssetType
 CREATE FUNCTION dbo."usp_processservicecontract_updateassettype"()
 RETURNS void LANGUAGE plpgsql AS $$
@@ -5380,26 +5149,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ServiceContractAssignment
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ServiceContractAssignment
-CREATE TYPE dbo."usp_getservicecontractassignment_row" AS ("assetmodelid" integer, "assettypeid" integer, "clientid" integer, "isinclunknownmanufactureyear" boolean, "manufacturerid" integer, "manufactureyearfrom" integer, "manufactureyearto" integer, "modelgroupid" integer, "servicecontractassignmentid" integer, "servicecontractid" integer, "servicecontractname" text);
-CREATE FUNCTION dbo."usp_getservicecontractassignment"("servicecontractassignmentid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontractassignment_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           t."assettypeid",
-           t."clientid",
-           t."isinclunknownmanufactureyear",
-           t."manufacturerid",
-           t."manufactureyearfrom",
-           t."manufactureyearto",
-           t."modelgroupid",
-           t."servicecontractassignmentid",
-           t."servicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
-    FROM dbo."servicecontractassignment" t
-    WHERE ($1 IS NULL OR t."servicecontractassignmentid" = $1)
-    ORDER BY t."servicecontractassignmentid"
-$$;
 
 -- Silos/ServiceContractAssignment
 CREATE FUNCTION dbo."usp_saveservicecontractassignment"("manufacturerid" integer DEFAULT NULL, INOUT "servicecontractassignmentid" integer DEFAULT NULL, "manufactureyearfrom" integer DEFAULT NULL, "manufactureyearto" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "isinclunknownmanufactureyear" boolean DEFAULT NULL, "assetmodelid" integer DEFAULT NULL)
@@ -5421,61 +5170,9 @@ BEGIN
     DELETE FROM dbo."servicecontractassignment" t WHERE t."servicecontractassignmentid" = $1;
 END $$;
 
--- Silos/ServiceContractAssignment_List
-CREATE TYPE dbo."usp_getservicecontractassignment_list_row" AS ("servicecontractid" integer, "assettypeid" integer, "clientid" integer, "manufacturerid" integer, "servicecontractassignmentid" integer, "manufactureyearfrom" integer, "manufactureyearto" integer, "modelgroupid" integer, "isinclunknownmanufactureyear" boolean, "assetmodelid" integer, "assetmodelname" text, "modelgroupname" text, "servicecontractname" text, "manufacturername" text);
-CREATE FUNCTION dbo."usp_getservicecontractassignment_list"("servicecontractid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontractassignment_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."servicecontractid",
-           t."assettypeid",
-           t."clientid",
-           t."manufacturerid",
-           t."servicecontractassignmentid",
-           t."manufactureyearfrom",
-           t."manufactureyearto",
-           t."modelgroupid",
-           t."isinclunknownmanufactureyear",
-           t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."manufacturerid")
-    FROM dbo."servicecontractassignment" t
-    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
-      AND ($4 IS NULL OR t."manufacturerid" = $4)
-      AND ($5 IS NULL OR t."modelgroupid" = $5)
-      AND ($6 IS NULL OR t."assetmodelid" = $6)
-    ORDER BY t."servicecontractassignmentid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ServiceContractFile
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ServiceContractFile
-CREATE TYPE dbo."usp_getservicecontractfile_row" AS ("filerefid" integer, "lastupdatedtext" text, "servicecontractfileid" integer, "servicecontractid" integer, "filereffullname" text);
-CREATE FUNCTION dbo."usp_getservicecontractfile"("servicecontractid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontractfile_row" LANGUAGE sql STABLE AS $$
-    SELECT t."filerefid",
-           t."lastupdatedtext",
-           t."servicecontractfileid",
-           t."servicecontractid",
-           t."filereffullname"
-    FROM dbo."servicecontractfile" t
-    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
-    ORDER BY t."servicecontractfileid"
-$$;
-
--- Silos/ServiceContractFile
-CREATE FUNCTION dbo."usp_saveservicecontractfile"("filerefid" integer DEFAULT NULL, INOUT "servicecontractfileid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."servicecontractfile" AS t ("filerefid", "servicecontractid") VALUES ($1, $3) RETURNING t."servicecontractfileid" INTO "usp_saveservicecontractfile"."servicecontractfileid";
-    ELSE
-        UPDATE dbo."servicecontractfile" AS t SET "filerefid" = $1, "servicecontractid" = $3 WHERE t."servicecontractfileid" = $2;
-    END IF;
-END $$;
 
 -- Silos/ServiceContractFile
 CREATE FUNCTION dbo."usp_deleteservicecontractfile"("servicecontractfileid" integer DEFAULT NULL)
@@ -5492,23 +5189,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- ServiceContractItem
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ServiceContractItem_List
-CREATE TYPE dbo."usp_getservicecontractitem_list_row" AS ("assetserialno" text, "servicecontractid" integer, "servicecontractitemid" integer, "addedtext" text, "removedtext" text, "isactive" boolean, "isnotactive" boolean, "assettypename" text);
-CREATE FUNCTION dbo."usp_getservicecontractitem_list"("servicecontractid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "isnotactive" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicecontractitem_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."servicecontractid",
-           t."servicecontractitemid",
-           t."addedtext",
-           t."removedtext",
-           t."isactive",
-           t."isnotactive",
-           t."assettypename"
-    FROM dbo."servicecontractitem" t
-    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
-    ORDER BY t."servicecontractitemid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ServiceContractModel
@@ -5559,38 +5239,6 @@ BEGIN
     DELETE FROM dbo."serviceitem" t WHERE t."serviceitemid" = $1;
 END $$;
 
--- Silos/ServiceItem_Copy
-CREATE FUNCTION dbo."usp_processserviceitem_copy"(INOUT "servicecontractid" integer DEFAULT NULL, "fromservicecontractid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceItem_Copy', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL') || ', ' || '@FromServiceContractID=' || coalesce($2::text, 'NULL'));
-END $$;
-
--- Silos/ServiceItem_List
-CREATE TYPE dbo."usp_getserviceitem_list_row" AS ("servicecontractid" integer, "serviceitemid" integer, "serviceitemname" text, "serviceitemtypeid" integer, "serviceitemtypename" text, "sortorder" integer, "hassoftwarecode" boolean, "isautodestructionapprovedoncriticalfail" boolean, "istestresultdiff" boolean, "maxtestresultdiff" numeric, "mintestresultdiff" numeric, "isactive" boolean, "invoicelinetypename" text);
-CREATE FUNCTION dbo."usp_getserviceitem_list"("servicecontractid" integer DEFAULT NULL, "serviceitemtypeid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getserviceitem_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."servicecontractid",
-           t."serviceitemid",
-           t."serviceitemname",
-           t."serviceitemtypeid",
-           (SELECT x."serviceitemtypename" FROM dbo."serviceitemtype" x WHERE x."serviceitemtypeid" = t."serviceitemtypeid"),
-           t."sortorder",
-           t."hassoftwarecode",
-           t."isautodestructionapprovedoncriticalfail",
-           t."istestresultdiff",
-           t."maxtestresultdiff",
-           t."mintestresultdiff",
-           t."isactive",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid")
-    FROM dbo."serviceitem" t
-    WHERE ($1 IS NULL OR t."servicecontractid" = $1)
-      AND ($2 IS NULL OR t."serviceitemtypeid" = $2)
-      AND (NOT coalesce($3, false) OR t."isactive")
-    ORDER BY t."serviceitemid"
-$$;
-
 -- Silos/ServiceItem_SortOrder
 CREATE FUNCTION dbo."usp_saveserviceitem_sortorder"(INOUT "serviceitemid" integer DEFAULT NULL, "sortorder" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -5601,14 +5249,6 @@ BEGIN
     ELSE
         UPDATE dbo."serviceitem" AS t SET "sortorder" = $2 WHERE t."serviceitemid" = $1;
     END IF;
-END $$;
-
--- Silos/ServiceItem_SortOrder
-CREATE FUNCTION dbo."usp_processserviceitem_sortorder"("servicecontractid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessServiceItem_SortOrder', NULL, '@ServiceContractID=' || coalesce($1::text, 'NULL'));
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
@@ -5635,69 +5275,13 @@ BEGIN
     DELETE FROM dbo."serviceitemfailurecategory" t WHERE t."serviceitemfailurecategoryid" = $1;
 END $$;
 
--- Silos/ServiceItemFailureCategory_List
-CREATE TYPE dbo."usp_getserviceitemfailurecategory_list_row" AS ("autodestructionapprovedoncriticalfailreporttext" text, "failurecategoryname" text, "failurecode" text, "failuretypename" text, "isactive" boolean, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean, "isphotoreqonnonrepairablefailure" boolean, "isrepairable" boolean, "iswarranty" boolean, "maxtestresultdiff" numeric, "mintestresultdiff" numeric, "servicecontractid" integer, "serviceitemfailurecategoryid" integer, "serviceitemid" integer, "serviceitemreporttext" text, "softwarecodereporttext" text, "trafficlightid" integer, "warrantyyear" integer);
-CREATE FUNCTION dbo."usp_getserviceitemfailurecategory_list"("servicecontractid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getserviceitemfailurecategory_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."autodestructionapprovedoncriticalfailreporttext",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."failurecategoryid"),
-           t."failurecode",
-           (SELECT x."failuretypename" FROM dbo."failuretype" x WHERE x."failuretypeid" = t."failuretypeid"),
-           t."isactive",
-           t."isinvoiceasmajorrepair",
-           t."isinvoiceaspaintrepairboss",
-           t."isinvoiceaspaintrepaircannister",
-           t."isphotoreqonnonrepairablefailure",
-           t."isrepairable",
-           t."iswarranty",
-           t."maxtestresultdiff",
-           t."mintestresultdiff",
-           t."servicecontractid",
-           t."serviceitemfailurecategoryid",
-           t."serviceitemid",
-           t."serviceitemreporttext",
-           t."softwarecodereporttext",
-           t."trafficlightid",
-           t."warrantyyear"
-    FROM dbo."serviceitemfailurecategory" t
-    ORDER BY t."serviceitemfailurecategoryid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ServiceItemType
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ServiceItemType
-CREATE TYPE dbo."usp_getserviceitemtype_row" AS ("canhavesoftwarecode" boolean, "canhavetestresultdiff" boolean, "iscleaningcheck" boolean, "isfunctionaltest" boolean, "serviceitemtypeid" integer, "serviceitemtypename" text);
-CREATE FUNCTION dbo."usp_getserviceitemtype"("serviceitemtypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getserviceitemtype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."canhavesoftwarecode",
-           t."canhavetestresultdiff",
-           t."iscleaningcheck",
-           t."isfunctionaltest",
-           t."serviceitemtypeid",
-           t."serviceitemtypename"
-    FROM dbo."serviceitemtype" t
-    WHERE ($1 IS NULL OR t."serviceitemtypeid" = $1)
-    ORDER BY t."serviceitemtypeid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ServiceType
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ServiceType
-CREATE TYPE dbo."usp_getservicetype_row" AS ("servicetypeid" integer, "servicetypename" text, "isstorage" boolean, "isquarantine" boolean);
-CREATE FUNCTION dbo."usp_getservicetype"("servicetypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getservicetype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."servicetypeid",
-           t."servicetypename",
-           t."isstorage",
-           t."isquarantine"
-    FROM dbo."servicetype" t
-    WHERE ($1 IS NULL OR t."servicetypeid" = $1)
-    ORDER BY t."servicetypeid"
-$$;
 
 -- Silos/ServiceType_All
 CREATE TYPE dbo."usp_getservicetype_all_row" AS ("servicetypefullname" text, "servicetypeid" integer, "servicetypename" text);
@@ -6493,19 +6077,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- WorkflowType
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/WorkflowType
-CREATE TYPE dbo."usp_getworkflowtype_row" AS ("workflowtypeid" integer, "workflowtypename" text, "isconsignmentasset" boolean, "isforeignasset" boolean, "isrepatasset" boolean);
-CREATE FUNCTION dbo."usp_getworkflowtype"()
-RETURNS SETOF dbo."usp_getworkflowtype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."workflowtypeid",
-           t."workflowtypename",
-           t."isconsignmentasset",
-           t."isforeignasset",
-           t."isrepatasset"
-    FROM dbo."workflowtype" t
-    ORDER BY t."workflowtypeid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- YNAnswer

@@ -16,7 +16,8 @@ RETURNS SETOF dbo."usp_getnominalcode_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- A service contract (Silos/ServiceContract) takes its asset type's Check In Photo Applicable? flag as
--- IsAssetTypeCheckInPhotoReq, by which Contract Settings offers Photo Required at Check In?.
+-- IsAssetTypeCheckInPhotoReq, by which Contract Settings offers Photo Required at Check In?; it counts its items (active
+-- ones), valid models and model groups (the tabs' captions).
 -- 210_functions_silos.sql leaves this procedure to this file.
 CREATE FUNCTION dbo."usp_getservicecontract"("servicecontractid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getservicecontract_row" LANGUAGE sql STABLE AS $$
@@ -68,10 +69,10 @@ RETURNS SETOF dbo."usp_getservicecontract_row" LANGUAGE sql STABLE AS $$
            (SELECT count(*)::int FROM dbo."servicecontractassignment" x WHERE x."servicecontractid" = t."servicecontractid"),
            t."ismanufacturerreq",
            t."ismanufactureyearreq",
-           t."hasservicecontractitem",
-           t."servicecontractitemactivecount",
+           EXISTS (SELECT 1 FROM dbo."servicecontractitem" x WHERE x."servicecontractid" = t."servicecontractid"),
+           (SELECT count(*)::int FROM dbo."servicecontractitem" x WHERE x."servicecontractid" = t."servicecontractid" AND x."isactive"),
            (SELECT count(*)::int FROM dbo."servicecontractmodel" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."servicecontractmodelgroupcount",
+           (SELECT count(*)::int FROM dbo."modelgroup" x WHERE x."servicecontractid" = t."servicecontractid"),
            t."isallassetmodel",
            t."isdestructionapprovalduringprocessing",
            t."isrepatriation",

@@ -56,10 +56,10 @@ Namespace Client.Details
                     Case Fields.ModelGroupItem_RepatAssetGrid_Columns.ModelGroupID.ColumnName
                         '' ModelGroupID options should be filtered to those visible by this ClientID that are of the correct AssetTypeID
                         If (row.Value(Fields.ModelGroupItem_RepatAssetGrid_Columns.AssetTypeID) IsNot Nothing And row.Value(Fields.ModelGroupItem_RepatAssetGrid_Columns.ClientID) IsNot Nothing) Then
-                            ' The list is limited to model groups for this row's AssetTypeID and
+                            ' The list is limited to the active repat model groups for this row's AssetTypeID and
                             ' ClientID. Both values are read from the row, so a row whose asset
                             ' type changes gets a new list the next time this editor opens.
-                            Dim result_ModelGroup As CacheItem = APSV.DataLayer.ModelGroup.Get(Nothing, Nothing, row.Value(Fields.ModelGroupItem_RepatAssetGrid_Columns.AssetTypeID), row.Value(Fields.ModelGroupItem_RepatAssetGrid_Columns.ClientID))
+                            Dim result_ModelGroup As CacheItem = APSV.DataLayer.ModelGroup.Get(Nothing, Nothing, row.Value(Fields.ModelGroupItem_RepatAssetGrid_Columns.AssetTypeID), row.Value(Fields.ModelGroupItem_RepatAssetGrid_Columns.ClientID), False, False, True, True)
                             ' The throw comes before RebindCombo, so a failed lookup does not
                             ' rebind the combo. The ScreenDataException carries the failed
                             ' CacheItem.
