@@ -201,9 +201,9 @@ Namespace ServiceContract.Details
 
 					If continueSave Then
 						If successState Then successState = Me._cfg.DataBinder.ServiceItemGrid_Save
-						' Only a partial success flags the follow-up step. A full success or a
-						' failure alone does not trigger it.
-						If .ServiceItemGrid.IsPartialSuccess Then
+						' Any row saved (a step moved or deleted) flags the follow-up step: the steps are
+						' numbered again and reach the contract's assets.
+						If .ServiceItemGrid.SuccessCount > 0 Then
 							refreshSave = True
 						Else
 						End If
@@ -214,8 +214,8 @@ Namespace ServiceContract.Details
 						End If
 					End If
 
-					' Sort order and asset service item refresh run only when the grid reports a
-					' partial success, and before the screen or grid is reloaded below.
+					' Sort order and asset service item refresh run when any row was saved, and
+					' before the screen or grid is reloaded below.
 					If refreshSave Then
 						Me._cfg.BusinessLogic.ServiceItem_SortOrder()
 					End If
