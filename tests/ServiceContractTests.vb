@@ -1,6 +1,7 @@
 ' Service contracts, their service steps and model groups, and the data-admin lookups (issues 47-49) through the Silos
 ' their screens call (ServiceContract.Details, ServiceItem_Copy.Editor, ServiceItem.Editor, ServiceContractAssignment,
 ' SalesOrderLine.Editor, Client.Details, the asset lists' filters, Data Admin), against the program's own database.
+Imports System.Windows.Forms
 Imports GALROREN.Common.DAL
 Imports Xunit
 
@@ -159,6 +160,48 @@ Public Class ServiceContractTests
     Assert.True(_dal.ServiceType.Get(4).GetSingleValue(Of Boolean)("ISQUARANTINE", True))
     Assert.Equal({"Repat Asset"}, _dal.WorkflowType.Get().Data.AsEnumerable().Where(Function(r) r.Field(Of Boolean)("ISREPATASSET")).Select(Function(r) r.Field(Of String)("WORKFLOWTYPENAME")))
     Assert.False(_dal.ReturnReason.Get(False).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("RETURNREASONNAME") = "Unknown").Field(Of Boolean)("ISNOTUNKNOWN"))
+  End Sub
+
+End Class
+
+''' <summary>Client Details driven in the program's logged-in window (LoggedInWindow).</summary>
+<Collection("database")>
+Public Class ClientModelGroupScreenTests
+  Implements IClassFixture(Of LoggedInWindow)
+
+  Private ReadOnly _db As DatabaseFixture
+  Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+
+  Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    _db = db
+    window.LogIn(db)
+    _form = window.Form
+  End Sub
+
+  ''' <summary>Client Details' Model Group Item Repat Asset: a row's Model Group drop-down offers the client's repat groups
+  ''' of its asset type, not its foreign ones.</summary>
+  <Fact>
+  Public Sub RepatModelGroupItemOffersOnlyTheClientsRepatGroups()
+    Dim dal = OpenDal(_db)
+    Dim clientId = NewClient(_db, "Repat items")
+    Assert.True(dal.ModelGroup.Save(3, clientId, Nothing, "Foreign " & clientId, Nothing, True, False, True).Success)
+    Dim repatGroup = CInt(dal.ModelGroup.Save(3, clientId, Nothing, "Repat " & clientId, Nothing, False, True, True).ReturnValue)
+    Assert.True(dal.ModelGroupItem.Save(3000, repatGroup, Nothing).Success)
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.Client.Details.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.Client.Details.Configuration),
+                           New GALROREN.Main.Screens.Client.Details.SpawnParameters With {.ClientID = clientId}, False))
+
+    Dim offered = Ui.OnUI(_form, Function()
+                                   fields.Tabs.SelectTab("ModelGroupItem_RepatAsset")
+                                   Dim grid = fields.ModelGroupItem_RepatAssetGrid.Controls.OfType(Of Telerik.WinControls.UI.RadGridView)().Single().GridControl
+                                   grid.CurrentCell = grid.Rows(0).Cells("MODELGROUPID")
+                                   grid.BeginEdit(True)
+                                   Dim names = CType(CType(grid.EditingControl, ComboBox).DataSource, DataTable).AsEnumerable().Select(Function(r) r.Field(Of String)("MODELGROUPNAME")).ToArray()
+                                   grid.CancelEdit()
+                                   Return names
+                                 End Function)
+
+    Assert.Equal({"Repat " & clientId}, offered)
   End Sub
 
 End Class
