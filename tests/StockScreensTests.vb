@@ -228,6 +228,152 @@ Public Class StockScreensTests
     Assert.True(rows(unit).Field(Of Boolean)(Silos.CalcStockLocation_StockAnalysis.Fields.ISHANDLINGUNIT))
   End Sub
 
+  ''' <summary>
+  ''' Asset movements keep to their filters (issues 48, 49): a cage's Asset Movements tab lists what moved into and out of that
+  ''' cage; Stocktake Details lists the move a re-sort made for the stocktake (of the place chosen) with the asset's stocktake
+  ''' status, and both name the stocktake; Asset Movements' CSV keeps to its To Stock Location, date and owner filters.
+  ''' </summary>
+  <Fact>
+  Public Sub AssetMovementsKeepToTheirCageStocktakeAndReportFilters()
+    Dim dal = OpenDal(_db)
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim locationId = CInt(RunSql(_db, "INSERT INTO dbo.Location (LocationName) VALUES ('Store ' || @p0) RETURNING LocationID", tag))
+    Dim rack = "RACK-" & locationId
+    RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, @p0, @p1, true)", locationId, rack)
+    Dim cageA = CInt(dal.StockLocation_AddStockCage.Execute(Nothing, 1, locationId, ParentStockLocationName:=rack).ReturnValue)
+    Dim cageB = CInt(dal.StockLocation_AddStockCage.Execute(Nothing, 1, locationId, ParentStockLocationName:=rack).ReturnValue)
+    Dim client = NewClient(_db, "Movement client")
+    Dim order = CInt(RunSql(_db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo, LocationID, ScheduledDeliveryDate) VALUES (@p0, @p0, @p1, current_date) RETURNING SalesOrderID", client, locationId))
+    For Each pair In {({"MV1-", "C" & cageA}), ({"MV2-", "C" & cageB})}
+      Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order, AssetSerialNo:=pair(0) & tag, AssetTypeID:=1, StockCageStockLocationName:=pair(1), StockLayerStockLocationName:="1").Success)
+    Next
+    Assert.True(dal.SalesOrder_CalcTotals.Execute(order, Nothing, Nothing, Nothing, False, Nothing).Success)
+    Dim line1 = CInt(RunSql(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", "MV1-" & tag))
+    Assert.True(dal.SalesOrderLine_StockLayerStockLocationID.Execute(line1, "C" & cageB, "1").Success)
+    Dim stocktake = CInt(dal.StockTake.Save(locationId, Nothing, 2, Nothing).ReturnValue)
+    Dim placeB = CInt(dal.StocktakeStockLocation_StockCage.Save(stocktake, Nothing, "C" & cageB).ReturnValue)
+    Dim placeA = CInt(dal.StocktakeStockLocation_StockCage.Save(stocktake, Nothing, "C" & cageA).ReturnValue)
+    Dim scanned = dal.StocktakeAsset.Save(Nothing, Nothing, "MV2-" & tag, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, placeB, Nothing, "C" & cageA, "1", Nothing, Nothing)
+    Assert.True(scanned.Success, scanned.ErrorMessage)
+
+    dal.ExpireAllCache()
+    Dim cageRows = dal.Movement_StockCageAssetList.Get(cageA).Data.AsEnumerable().ToList()
+    Assert.Equal({"MV1-", "MV1-", "MV2-"}.Select(Function(x) x & tag), cageRows.Select(Function(r) r.Field(Of String)(Silos.Movement_StockCageAssetList.Fields.ASSETSERIALNO)))
+    Assert.Equal({Nothing, Nothing, "ST" & stocktake}, cageRows.Select(Function(r) r.Field(Of String)(Silos.Movement_StockCageAssetList.Fields.STOCKTAKEREF)))
+    Dim resort = dal.Movement_StocktakeList.Get(stocktake, Nothing).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({"MV2-" & tag, "Expected", "C" & cageA & " - L1"}, {resort.Field(Of String)(Silos.Movement_StocktakeList.Fields.ASSETSERIALNO), resort.Field(Of String)(Silos.Movement_StocktakeList.Fields.STOCKTAKEITEMSTATUSNAME), resort.Field(Of String)(Silos.Movement_StocktakeList.Fields.TOSTOCKLOCATIONFULLNAME)})
+    Assert.Equal(placeB, resort.Field(Of Integer?)(Silos.Movement_StocktakeList.Fields.STOCKTAKESTOCKLOCATIONID))
+    Assert.Equal(0, dal.Movement_StocktakeList.Get(stocktake, placeA).Data.Rows.Count)
+
+    Dim csv = GALROREN.Common.Helpers.CSVReportHelper.ExportMovement_List(Nothing, Nothing, client, client, Nothing, Nothing, Nothing, "C" & cageA, Date.Today, Date.Today, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.False(csv.IsCriticalError, csv.CriticalErrorMessage)
+    Dim lines = IO.File.ReadAllLines(csv.Information).Skip(1).ToList()
+    Assert.Equal(2, lines.Count)
+    Assert.Contains("ST" & stocktake, lines(1))
+    Assert.Equal(2, dal.Movement_ReportList.Get(AssetSerialNo:="MV1-" & tag).Data.Rows.Count)
+    Assert.Equal(0, dal.Movement_ReportList.Get(AssetSerialNo:="MV1-" & tag, OwnerClientID:=NewClient(_db, "Other owner")).Data.Rows.Count)
+  End Sub
+
+  ''' <summary>
+  ''' Stock item movements keep to their item, handling unit and stocktake (issues 48, 49): Handling Unit Details lists the cages
+  ''' moved into or out of that unit (one cage when chosen), a cage's Stock Item Movements its own moves with their names, and
+  ''' Stocktake Details the move of an item scanned on the stocktake, with its stocktake status; the cage's move names the stocktake.
+  ''' </summary>
+  <Fact>
+  Public Sub StockItemMovementsKeepToTheirItemHandlingUnitAndStocktake()
+    Dim dal = OpenDal(_db)
+    Dim locationId = CInt(RunSql(_db, "INSERT INTO dbo.Location (LocationName) VALUES ('Store ' || @p0) RETURNING LocationID", Guid.NewGuid().ToString("N").Substring(0, 6)))
+    Dim rack = "RACK-" & locationId
+    Dim place = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, @p0, @p1, true) RETURNING StockLocationID", locationId, rack))
+    Dim firstUnit = CInt(dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 2, True, locationId, place).ReturnValue)
+    Dim cage = CInt(dal.StockLocation_AddStockCage.Execute(Nothing, 1, locationId, ParentStockLocationName:="H" & firstUnit).ReturnValue)
+    Dim other = CInt(dal.StockLocation_AddStockCage.Execute(Nothing, 1, locationId, ParentStockLocationName:="H" & (firstUnit + 1)).ReturnValue)
+    Dim stocktake = CInt(dal.StockTake.Save(locationId, Nothing, 1, Nothing).ReturnValue)
+    Assert.True(dal.StocktakeStockLocation_StockLocation.Save(place, stocktake, Nothing).Success)
+    Dim stocktakePlace = CInt(RunSql(_db, "SELECT StocktakeStockLocationID FROM dbo.StocktakeStockLocation WHERE StocktakeID = @p0", stocktake))
+    Assert.True(dal.StocktakeItem.Save("C" & cage, Nothing, stocktakePlace, Nothing).Success)
+    Assert.True(dal.StockLocation_StockCageParentStockLocationID.Execute("H" & (firstUnit + 1), cage).Success)
+
+    dal.ExpireAllCache()
+    Dim unitRows = dal.StockLocationMovement_HandlingUnitStockCageList.Get(firstUnit, Nothing).Data.AsEnumerable().ToList()
+    Assert.Equal({"C" & cage, "C" & cage}, unitRows.Select(Function(r) r.Field(Of String)(Silos.StockLocationMovement_HandlingUnitStockCageList.Fields.ITEMSTOCKLOCATIONNAME)))
+    Assert.Equal({"Created", "Moved"}, unitRows.Select(Function(r) r.Field(Of String)(Silos.StockLocationMovement_HandlingUnitStockCageList.Fields.MOVEMENTTYPENAME)))
+    Assert.Equal({"H" & firstUnit, rack}, {unitRows(1).Field(Of String)(Silos.StockLocationMovement_HandlingUnitStockCageList.Fields.FROMHANDLINGUNITSTOCKLOCATIONNAME), unitRows(1).Field(Of String)(Silos.StockLocationMovement_HandlingUnitStockCageList.Fields.TOSTOCKLOCATIONSTOCKLOCATIONNAME)})
+    Assert.Equal(2, dal.StockLocationMovement_HandlingUnitStockCageList.Get(firstUnit + 1, Nothing).Data.Rows.Count)
+    Assert.Equal(1, dal.StockLocationMovement_HandlingUnitStockCageList.Get(firstUnit + 1, other).Data.Rows.Count)
+    Dim own = dal.StockLocationMovement_ItemStockLocationList.Get(cage).Data.AsEnumerable().ToList()
+    Assert.Equal({Nothing, "ST" & stocktake}, own.Select(Function(r) r.Field(Of String)(Silos.StockLocationMovement_ItemStockLocationList.Fields.STOCKTAKEREF)))
+    Assert.Equal("H" & (firstUnit + 1), own(1).Field(Of String)(Silos.StockLocationMovement_ItemStockLocationList.Fields.TOHANDLINGUNITSTOCKLOCATIONNAME))
+    Dim counted = dal.StockLocationMovement_StocktakeList.Get(stocktake, stocktakePlace).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({"C" & cage, "Unexpected"}, {counted.Field(Of String)(Silos.StockLocationMovement_StocktakeList.Fields.ITEMSTOCKLOCATIONNAME), counted.Field(Of String)(Silos.StockLocationMovement_StocktakeList.Fields.STOCKTAKEITEMSTATUSNAME)})
+  End Sub
+
+  ''' <summary>
+  ''' Lookups and filters keep the rows they name (issues 48, 49): the movement types of assets and of stock items, the statuses of
+  ''' delivery pallets and cages and the lists filtered on them, a transfer list's Missing items, the open cages Add Stock Cage
+  ''' counts, the cage suggested for an asset and its place, the assets picked onto a dispatch pallet, and a transfer order's lines
+  ''' with their current status, order, layer and the contract they go to.
+  ''' </summary>
+  <Fact>
+  Public Sub LookupsAndStatusFiltersKeepTheRowsTheyName()
+    Dim dal = OpenDal(_db)
+    Dim typeName = Function(asset As Boolean) dal.MovementType_SimpleList.Get(asset, Not asset).Data.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.MovementType_SimpleList.Fields.MOVEMENTTYPENAME)).ToList()
+    Assert.Contains("Checked In", typeName(True))
+    Assert.DoesNotContain("Created", typeName(True))
+    Assert.Contains("Created", typeName(False))
+    Assert.DoesNotContain("Checked In", typeName(False))
+    Dim statusName = Function(isPallet As Boolean) dal.StockLocationStatus.Get(isPallet, Not isPallet, False).Data.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StockLocationStatus.Fields.STOCKLOCATIONSTATUSNAME)).ToList()
+    Assert.Equal({"Check In Pending", "Check In Partial", "Complete"}, statusName(True))
+    Assert.Equal({"Complete", "Empty", "In Use", "Closed"}, statusName(False))
+
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim locationId = CInt(RunSql(_db, "INSERT INTO dbo.Location (LocationName) VALUES ('Store ' || @p0) RETURNING LocationID", tag))
+    Dim rack = "RACK-" & locationId
+    RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, @p0, @p1, true)", locationId, rack)
+    Dim client = NewClient(_db, "Lookup client")
+    Dim contract = CInt(RunSql(_db, "INSERT INTO dbo.ServiceContract (ClientID, AssetTypeID, ServiceTypeID, ServiceContractName, IsActive, IsConfirmed) VALUES (@p0, 1, 3, 'Refurb ' || @p0, true, true) RETURNING ServiceContractID", client))
+    Dim cage = CInt(dal.StockLocation_AddStockCage.Execute(client, 1, locationId, StockCageServiceContractID:=contract, ParentStockLocationName:=rack, AssetTypeID:=1).ReturnValue)
+    Dim empty = CInt(dal.StockLocation_AddStockCage.Execute(client, 1, locationId, ParentStockLocationName:=rack).ReturnValue)
+    Dim order = CInt(RunSql(_db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo, LocationID, ScheduledDeliveryDate) VALUES (@p0, @p0, @p1, current_date) RETURNING SalesOrderID", client, locationId))
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order, AssetSerialNo:="LK-" & tag, AssetTypeID:=1, StockCageStockLocationName:="C" & cage, StockLayerStockLocationName:="1", ServiceContractID:=contract).Success)
+    Assert.True(dal.SalesOrder_CalcTotals.Execute(order, Nothing, Nothing, Nothing, False, Nothing).Success)
+    RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, SalesOrderID, LocationID, IsActive, StockLocationStatusID) VALUES (2, @p0, @p1, true, 1), (2, @p0, @p1, false, 3)", order, locationId)
+
+    Assert.Equal({empty}, dal.StockLocation_StockCageList.Get(False, locationId, FilterStockLocationStatusID:=4).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(Silos.StockLocation_StockCageList.Fields.STOCKLOCATIONID)))
+    Assert.Equal(1, dal.StockLocation_DeliveryPalletList.Get(order, Nothing, Nothing, 3).Data.Rows.Count)
+    Dim count = Function(contractId As Integer?) dal.StockLocation_StockCageCount.Get(locationId, contractId, False, client, False, Nothing, Nothing, Nothing, Nothing, If(contractId Is Nothing, Nothing, CType(1, Integer?)), False, Nothing, Nothing).Data.Rows(0).Field(Of Integer)(Silos.StockLocation_StockCageCount.Fields.STOCKCAGECOUNT)
+    Assert.Equal({1, 1}, {count(contract), count(Nothing)})
+    Dim assetId = CInt(RunSql(_db, "SELECT AssetID FROM dbo.Asset WHERE AssetSerialNo = @p0", "LK-" & tag))
+    Assert.True(dal.StockLocation_GenerateStockCage.Execute(assetId, Nothing, Nothing, Nothing, Nothing, False, 1, locationId, rack).Success)
+    Dim suggested = dal.StockLocation_SuggestedStockCageByAssetID.Get(assetId, False).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(rack, suggested.Field(Of String)(Silos.StockLocation_SuggestedStockCageByAssetID.Fields.PARENTSTOCKLOCATIONFULLNAME))
+    Assert.NotEqual(cage, suggested.Field(Of Integer?)(Silos.StockLocation_SuggestedStockCageByAssetID.Fields.STOCKCAGESTOCKLOCATIONID))
+
+    Dim list = CInt(dal.PickList.Save(Nothing, locationId, locationId, Nothing, Nothing, Nothing, Nothing).ReturnValue)
+    Dim items = {cage, empty}.Select(Function(c) CInt(dal.PickListItem.Save(list, Nothing, "C" & c).ReturnValue)).ToList()
+    Assert.True(dal.PickList_Confirm.Execute(list, False).Success)
+    Assert.True(dal.PickListItem_Missing.Execute(items(1)).Success)
+    Assert.Equal({items(1)}, dal.PickListItem_List.Get(list, 4).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(Silos.PickListItem_List.Fields.PICKLISTITEMID)))
+
+    Dim dispatchOrder = CInt(RunSql(_db, "INSERT INTO dbo.DispatchOrder (ConsignmentClientID, DispatchOrderNo) VALUES (@p0, @p0) RETURNING DispatchOrderID", client))
+    RunSql(_db, "UPDATE dbo.SalesOrderLine SET DispatchOrderID = @p0, DispatchApprovedStatusID = 1 WHERE SalesOrderID = @p1", dispatchOrder, order)
+    Dim pallet = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrder, 1, locationId, Nothing).ReturnValue)
+    Dim otherPallet = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrder, 1, locationId, Nothing).ReturnValue)
+    Assert.True(dal.SalesOrderLine_DispatchPalletStockLocationID.Execute(dispatchOrder, "P" & pallet, locationId, cage).Success)
+    Dim picked = dal.Movement_DispatchPalletList.Get(pallet).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({"LK-" & tag, "C" & cage & " - L1", "P" & pallet & " - L1"}, {picked.Field(Of String)(Silos.Movement_DispatchPalletList.Fields.ASSETSERIALNO), picked.Field(Of String)(Silos.Movement_DispatchPalletList.Fields.FROMSTOCKLOCATIONFULLNAME), picked.Field(Of String)(Silos.Movement_DispatchPalletList.Fields.TOSTOCKLOCATIONFULLNAME)})
+    Assert.Equal(0, dal.Movement_DispatchPalletList.Get(otherPallet).Data.Rows.Count)
+
+    Dim transfer = CInt(RunSql(_db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderTypeID) VALUES (@p0, 4) RETURNING SalesOrderID", client))
+    Dim lineId = CInt(RunSql(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0", order))
+    Assert.True(dal.SalesOrderTransferLine_Add.Execute(transfer, lineId).Success)
+    RunSql(_db, "UPDATE dbo.SalesOrderTransferLine SET ServiceContractID = @p0 WHERE SalesOrderID = @p1", contract, transfer)
+    Dim transferLine = dal.SalesOrderTransferLine_List.Get(transfer, Nothing).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(order, transferLine.Field(Of Integer?)(Silos.SalesOrderTransferLine_List.Fields.SALESORDERNO))
+    Assert.Equal({"Checked In", "C" & cage & " - L1", "Refurb " & client}, {transferLine.Field(Of String)(Silos.SalesOrderTransferLine_List.Fields.ASSETSTATUSNAME), transferLine.Field(Of String)(Silos.SalesOrderTransferLine_List.Fields.STOCKLAYERSTOCKLOCATIONFULLNAME), transferLine.Field(Of String)(Silos.SalesOrderTransferLine_List.Fields.TRANSFERTOSERVICECONTRACTNAME)})
+    Assert.True(transferLine.Field(Of Boolean)(Silos.SalesOrderTransferLine_List.Fields.HASTRANSFERTOSERVICECONTRACT))
+  End Sub
+
   ''' <summary>Dates typed into the report screens' date pickers (Asset Storage Report's From and To Date) are their values.</summary>
   <Fact>
   Public Sub TypedDatesAreTheFiltersValues()

@@ -133,14 +133,16 @@ CREATE FUNCTION dbo.usp_ProcessStockLocation_GenerateStockCage(assetid integer D
         ownerclientid integer DEFAULT NULL, returnreasonid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
-DECLARE v_id integer := dbo.stocklocation_addstockcage($8, $7, $9);
+DECLARE v_id integer := dbo.stocklocation_addstockcage($8, $7, $9); a dbo.asset;
 BEGIN
-    UPDATE dbo.stocklocation s SET assetmatchtypeid = $2, stockcageassetmodelid = $3, assetmodelid = $3, assettypeid = $4,
-        consignmentclientid = $5, hascheckinphoto = coalesce($6, false), salesorderid = $10, stockcageservicecontractid = $11,
-        servicecontractid = $11, stockcageownerclientid = $12, ownerclientid = $12, stockcagereturnreasonid = $13,
-        returnreasonid = $13, isinternal = false, isnotinternal = true,
-        stockcageassetstatusid = CASE WHEN $11 IS NULL THEN 26 WHEN NOT coalesce($6, false) AND EXISTS (SELECT 1 FROM dbo.servicecontract c
-            WHERE c.servicecontractid = $11 AND c.ischeckinphotoreq) THEN 24 ELSE 9 END -- the status check-in gives its asset (220)
+    SELECT * INTO a FROM dbo.asset x WHERE x.assetid = $1; -- a cage made for an asset takes the settings not given from it
+    UPDATE dbo.stocklocation s SET assetmatchtypeid = $2, stockcageassetmodelid = coalesce($3, a.assetmodelid), assetmodelid = coalesce($3, a.assetmodelid),
+        assettypeid = coalesce($4, a.assettypeid), consignmentclientid = coalesce($5, a.consignmentclientid), hascheckinphoto = coalesce($6, false),
+        salesorderid = $10, stockcageservicecontractid = coalesce($11, a.servicecontractid), servicecontractid = coalesce($11, a.servicecontractid),
+        stockcageownerclientid = coalesce($12, a.compositeownerclientid), ownerclientid = coalesce($12, a.compositeownerclientid),
+        stockcagereturnreasonid = coalesce($13, a.returnreasonid), returnreasonid = coalesce($13, a.returnreasonid), isinternal = false, isnotinternal = true,
+        stockcageassetstatusid = CASE WHEN coalesce($11, a.servicecontractid) IS NULL THEN 26 WHEN NOT coalesce($6, false) AND EXISTS (SELECT 1 FROM dbo.servicecontract c
+            WHERE c.servicecontractid = coalesce($11, a.servicecontractid) AND c.ischeckinphotoreq) THEN 24 ELSE 9 END -- the status check-in gives its asset (220)
     WHERE s.stocklocationid = v_id;
 END $$;
 
@@ -434,6 +436,7 @@ RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlist_row" LANGUAGE sql STA
       AND ($1 IS NULL OR t."salesorderid" = $1)
       AND ($2 IS NULL OR t."locationid" = $2)
       AND ($3 IS NULL OR t."parentstocklocationid" = $3)
+      AND ($4 IS NULL OR t."stocklocationstatusid" = $4)
     ORDER BY t."stocklocationid"
 $$;
 
@@ -631,6 +634,7 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE A
       AND ($10 IS NULL OR t."consignmentclientid" = $10)
       AND (nullif(btrim($11), '') IS NULL OR upper(dbo.stocklocation_fullname(t."handlingunitstocklocationid")) = upper(btrim($11)))
       AND ($12 IS NULL OR t."stocklocationstocklocationid" = $12)
+      AND ($13 IS NULL OR t."stocklocationstatusid" = $13)
       AND ($14 IS NULL OR t."assettypeid" = $14)
       AND ($19 IS NULL OR t."stockcageownerclientid" = $19)
       AND ($20 IS NULL OR t."stockcagereturnreasonid" = $20)
