@@ -258,6 +258,7 @@ Public Class StockScreensTests
 
     dal.ExpireAllCache()
     Dim cageRows = dal.Movement_StockCageAssetList.Get(cageA).Data.AsEnumerable().ToList()
+    Assert.Equal(3, dal.StockLocation_StockCage.Get(cageA).Data.Rows(0).Field(Of Integer?)(Silos.StockLocation_StockCage.Fields.ASSETMOVEMENTCOUNT))
     Assert.Equal({"MV1-", "MV1-", "MV2-"}.Select(Function(x) x & tag), cageRows.Select(Function(r) r.Field(Of String)(Silos.Movement_StockCageAssetList.Fields.ASSETSERIALNO)))
     Assert.Equal({Nothing, Nothing, "ST" & stocktake}, cageRows.Select(Function(r) r.Field(Of String)(Silos.Movement_StockCageAssetList.Fields.STOCKTAKEREF)))
     Dim resort = dal.Movement_StocktakeList.Get(stocktake, Nothing).Data.Rows.Cast(Of DataRow)().Single()
@@ -278,6 +279,7 @@ Public Class StockScreensTests
   ''' Stock item movements keep to their item, handling unit and stocktake (issues 48, 49): Handling Unit Details lists the cages
   ''' moved into or out of that unit (one cage when chosen), a cage's Stock Item Movements its own moves with their names, and
   ''' Stocktake Details the move of an item scanned on the stocktake, with its stocktake status; the cage's move names the stocktake.
+  ''' A handling unit moved keeps its own ID (its Details load) and counts its movements; its cage filter offers the cages moved.
   ''' </summary>
   <Fact>
   Public Sub StockItemMovementsKeepToTheirItemHandlingUnitAndStocktake()
@@ -293,8 +295,12 @@ Public Class StockScreensTests
     Dim stocktakePlace = CInt(RunSql(_db, "SELECT StocktakeStockLocationID FROM dbo.StocktakeStockLocation WHERE StocktakeID = @p0", stocktake))
     Assert.True(dal.StocktakeItem.Save("C" & cage, Nothing, stocktakePlace, Nothing).Success)
     Assert.True(dal.StockLocation_StockCageParentStockLocationID.Execute("H" & (firstUnit + 1), cage).Success)
+    Assert.True(dal.StockLocation_HandlingUnitParentStockLocationID.Execute(rack, firstUnit).Success)
 
     dal.ExpireAllCache()
+    Dim unit = dal.StockLocation_HandlingUnit.Get(firstUnit).Data.Rows(0)
+    Assert.Equal({firstUnit, 2, 1}, {Silos.StockLocation_HandlingUnit.Fields.HANDLINGUNITSTOCKLOCATIONID, Silos.StockLocation_HandlingUnit.Fields.STOCKCAGEMOVEMENTCOUNT, Silos.StockLocation_HandlingUnit.Fields.HANDLINGUNITMOVEMENTCOUNT}.Select(Function(f) unit.Field(Of Integer?)(f).Value))
+    Assert.Equal({"C" & cage}, dal.StockLocation_StockCageSimpleList.Get(firstUnit).Data.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StockLocation_StockCageSimpleList.Fields.STOCKLOCATIONNAME)))
     Dim unitRows = dal.StockLocationMovement_HandlingUnitStockCageList.Get(firstUnit, Nothing).Data.AsEnumerable().ToList()
     Assert.Equal({"C" & cage, "C" & cage}, unitRows.Select(Function(r) r.Field(Of String)(Silos.StockLocationMovement_HandlingUnitStockCageList.Fields.ITEMSTOCKLOCATIONNAME)))
     Assert.Equal({"Created", "Moved"}, unitRows.Select(Function(r) r.Field(Of String)(Silos.StockLocationMovement_HandlingUnitStockCageList.Fields.MOVEMENTTYPENAME)))
@@ -369,7 +375,7 @@ Public Class StockScreensTests
     Assert.True(dal.SalesOrderTransferLine_Add.Execute(transfer, lineId).Success)
     RunSql(_db, "UPDATE dbo.SalesOrderTransferLine SET ServiceContractID = @p0 WHERE SalesOrderID = @p1", contract, transfer)
     Dim transferLine = dal.SalesOrderTransferLine_List.Get(transfer, Nothing).Data.Rows.Cast(Of DataRow)().Single()
-    Assert.Equal(order, transferLine.Field(Of Integer?)(Silos.SalesOrderTransferLine_List.Fields.SALESORDERNO))
+    Assert.Equal(client, transferLine.Field(Of Integer)(Silos.SalesOrderTransferLine_List.Fields.SALESORDERNO)) ' the current order's no
     Assert.Equal({"Checked In", "C" & cage & " - L1", "Refurb " & client}, {transferLine.Field(Of String)(Silos.SalesOrderTransferLine_List.Fields.ASSETSTATUSNAME), transferLine.Field(Of String)(Silos.SalesOrderTransferLine_List.Fields.STOCKLAYERSTOCKLOCATIONFULLNAME), transferLine.Field(Of String)(Silos.SalesOrderTransferLine_List.Fields.TRANSFERTOSERVICECONTRACTNAME)})
     Assert.True(transferLine.Field(Of Boolean)(Silos.SalesOrderTransferLine_List.Fields.HASTRANSFERTOSERVICECONTRACT))
   End Sub

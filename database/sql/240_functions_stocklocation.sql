@@ -260,7 +260,8 @@ BEGIN
             v_item.stocklocationtypeid = 8, v_item.stocklocationtypeid, $5, CASE WHEN $5 IS NOT NULL THEN 1 ELSE 0 END,
             (SELECT p.picklistref FROM dbo.picklist p WHERE p.picklistid = $5), localtimestamp, current_date, dbo.fn_CurrentDBUserID());
     UPDATE dbo.stocklocation s SET parentstocklocationid = v_parent.stocklocationid, parentstocklocationname = v_parent.stocklocationname,
-        locationid = v_location, handlingunitstocklocationid = CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
+        locationid = v_location, handlingunitstocklocationid = CASE WHEN v_item.stocklocationtypeid = 7 THEN v_item.stocklocationid -- a unit is its own
+            WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
         isparenthandlingunit = coalesce(v_parent.stocklocationtypeid = 7, false),
         stocklocationstocklocationid = CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.parentstocklocationid ELSE v_parent.stocklocationid END
     WHERE s.stocklocationid = v_item.stocklocationid;
@@ -455,10 +456,12 @@ RETURNS SETOF dbo."usp_getstocklocation_handlingunit_row" LANGUAGE sql STABLE AS
            t."consignmentclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."isinternal",
-           t."stockcagecount",
-           t."stockcagemovementcount",
-           t."handlingunitmovementcount",
-           t."assetcount"
+           (SELECT count(*)::int FROM dbo.stocklocation c WHERE c.parentstocklocationid = t.stocklocationid AND c.stocklocationtypeid = 3),
+           -- its movement tabs' counts: the cages moved into or out of it, and its own moves
+           (SELECT count(*)::int FROM dbo."stocklocationmovement" m JOIN dbo."stocklocation" c ON c."stocklocationid" = m."itemstocklocationid"
+            WHERE c."stocklocationtypeid" = 3 AND t."stocklocationid" IN (m."fromstocklocationstocklocationid", m."tostocklocationstocklocationid")),
+           (SELECT count(*)::int FROM dbo."stocklocationmovement" m WHERE m."itemstocklocationid" = t."stocklocationid"),
+           (SELECT coalesce(sum(c.assetcount), 0)::int FROM dbo.stocklocation c WHERE c.parentstocklocationid = t.stocklocationid AND c.stocklocationtypeid = 3)
     FROM dbo."stocklocation" t
     WHERE t."stocklocationtypeid" = 7
       AND ($1 IS NULL OR t."stocklocationid" = $1)
@@ -512,8 +515,11 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcage_row" LANGUAGE sql STABLE AS $$
            t."stockcagestocklocationid",
            t."stockcageassetstatustrafficlightid",
            t."isstockcageforeignasset",
-           t."assetmovementcount",
-           t."stockcagemovementcount",
+           -- its movement tabs' counts: the asset movements into or out of it (423's Movement_StockCageAssetList), and its own moves
+           (SELECT count(*)::int FROM (SELECT m."stockcagestocklocationid" AS cageid, lag(m."stockcagestocklocationid")
+                OVER (PARTITION BY m."assetid" ORDER BY m."movementid") AS fromcageid FROM dbo."movement" m) m
+            WHERE t."stocklocationid" IN (m.cageid, m.fromcageid)),
+           (SELECT count(*)::int FROM dbo."stocklocationmovement" m WHERE m."itemstocklocationid" = t."stocklocationid"),
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
            t."consignmentclientid",
@@ -646,14 +652,17 @@ $$;
 
 -- (was generated) Silos/StockLocation_StockCageSimpleList
 CREATE TYPE dbo."usp_getstocklocation_stockcagesimplelist_row" AS ("handlingunitstocklocationid" integer, "stocklocationid" integer, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_stockcagesimplelist"()
+-- Each cage with the handling unit it stands in and each one it was moved into or out of (Handling Unit Details' cage filter).
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagesimplelist"("handlingunitstocklocationid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocklocation_stockcagesimplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."handlingunitstocklocationid",
-           t."stocklocationid",
-           t."stocklocationname"
+    SELECT DISTINCT h.id, t."stocklocationid", t."stocklocationname"
     FROM dbo."stocklocation" t
-    WHERE t."stocklocationtypeid" = 3
-    ORDER BY t."stocklocationid"
+    CROSS JOIN LATERAL (SELECT t."handlingunitstocklocationid" AS id
+                        UNION SELECT u."stocklocationid" FROM dbo."stocklocationmovement" m JOIN dbo."stocklocation" u
+                            ON u."stocklocationid" IN (m."fromstocklocationstocklocationid", m."tostocklocationstocklocationid") AND u."stocklocationtypeid" = 7
+                        WHERE m."itemstocklocationid" = t."stocklocationid") h
+    WHERE t."stocklocationtypeid" = 3 AND ($1 IS NULL OR h.id = $1)
+    ORDER BY t."stocklocationid", h.id
 $$;
 
 -- (was generated) Silos/StockLocation_StockTakeSearch
