@@ -421,7 +421,7 @@ CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlist"("salesorderid" int
 RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlist_row" LANGUAGE sql STABLE AS $$
     SELECT t."parentstocklocationname",
            t."salesorderid",
-           t."salesorderlinecount",
+           (SELECT count(*)::int FROM dbo.salesorderline l WHERE l.deliverypalletstocklocationid = t.stocklocationid), -- the lines checked in from it
            t."stocklocationid",
            t."stocklocationname",
            (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),

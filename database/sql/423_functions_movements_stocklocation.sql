@@ -81,9 +81,10 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagecount_row" LANGUAGE sql STABLE 
            $2, coalesce($3, false), $4, coalesce($5, false), $6, $7, $8, $9, $10, coalesce($11, false), $12, $13
 $$;
 
--- Silos/StockLocation_SuggestedStockCageByAssetID: the newest open cage (not internal) made for the asset's type, model (or
--- the model given), clients, contract and return reason in its warehouse, with or without a check-in photo as asked, and the
--- place it stands in (GenerateStockCage, 240, makes one with the asset's settings when there is none).
+-- Silos/StockLocation_SuggestedStockCageByAssetID: the newest open cage (not internal, of no order) in the asset's warehouse
+-- for its type, consignment client and contract, with or without a check-in photo as asked, whose model (or the model given),
+-- owner and return reason are the asset's or not set, other than the cage it is in; and the place the cage stands in
+-- (GenerateStockCage, 240, makes one with the asset's settings when there is none).
 CREATE TYPE dbo."usp_getstocklocation_suggestedstockcagebyassetid_row" AS ("assetid" integer, "hascheckinphoto" boolean, "layercount" integer, "parentstocklocationfullname" text, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "assetmodelid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_suggestedstockcagebyassetid"("assetid" integer DEFAULT NULL, "hascheckinphoto" boolean DEFAULT NULL, "assetmodelid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocklocation_suggestedstockcagebyassetid_row" LANGUAGE sql STABLE AS $$
@@ -91,11 +92,14 @@ RETURNS SETOF dbo."usp_getstocklocation_suggestedstockcagebyassetid_row" LANGUAG
            t."stocklocationname", t."assetmodelid"
     FROM dbo."asset" a
     JOIN dbo."stocklocation" t ON t."stocklocationtypeid" = 3 AND t."isactive" AND NOT coalesce(t."iscomplete", false)
-        AND NOT coalesce(t."isclosed", false) AND NOT coalesce(t."isinternal", false) AND t."locationid" = a."locationid"
+        AND NOT coalesce(t."isclosed", false) AND NOT coalesce(t."isinternal", false)
+        AND t."locationid" = coalesce(a."locationid", (SELECT coalesce(l."locationid", o."locationid") FROM dbo."salesorderline" l
+            LEFT JOIN dbo."salesorder" o ON o."salesorderid" = l."salesorderid" WHERE l."salesorderlineid" = a."salesorderlineid")) -- uncaged: its order's
         AND t."hascheckinphoto" = coalesce($2, false) AND t."assettypeid" IS NOT DISTINCT FROM a."assettypeid"
-        AND t."assetmodelid" IS NOT DISTINCT FROM coalesce($3, a."assetmodelid") AND t."consignmentclientid" IS NOT DISTINCT FROM a."consignmentclientid"
-        AND t."servicecontractid" IS NOT DISTINCT FROM a."servicecontractid" AND t."ownerclientid" IS NOT DISTINCT FROM a."compositeownerclientid"
-        AND t."returnreasonid" IS NOT DISTINCT FROM a."returnreasonid" AND t."salesorderid" IS NULL
+        AND t."consignmentclientid" IS NOT DISTINCT FROM a."consignmentclientid" AND t."stockcageservicecontractid" IS NOT DISTINCT FROM a."servicecontractid"
+        AND (t."stockcageassetmodelid" IS NULL OR t."stockcageassetmodelid" = coalesce($3, a."assetmodelid"))
+        AND (t."stockcageownerclientid" IS NULL OR t."stockcageownerclientid" = a."compositeownerclientid")
+        AND (t."stockcagereturnreasonid" IS NULL OR t."stockcagereturnreasonid" = a."returnreasonid") AND t."salesorderid" IS NULL
         AND t."stocklocationid" IS DISTINCT FROM a."stockcagestocklocationid"
     WHERE a."assetid" = $1
     ORDER BY t."stocklocationid" DESC LIMIT 1
