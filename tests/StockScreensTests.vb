@@ -278,7 +278,7 @@ Public Class StockScreensTests
   ''' <summary>
   ''' Stock item movements keep to their item, handling unit and stocktake (issues 48, 49): Handling Unit Details lists the cages
   ''' moved into or out of that unit (one cage when chosen), a cage's Stock Item Movements its own moves with their names, and
-  ''' Stocktake Details the move of an item scanned on the stocktake, with its stocktake status; the cage's move names the stocktake.
+  ''' Stocktake Details the move of an item scanned on the stocktake, with its stocktake status (and counts it); the cage's move names the stocktake.
   ''' A handling unit moved keeps its own ID (its Details load) and counts its movements; its cage filter offers the cages moved.
   ''' </summary>
   <Fact>
@@ -311,6 +311,7 @@ Public Class StockScreensTests
     Assert.Equal({Nothing, "ST" & stocktake}, own.Select(Function(r) r.Field(Of String)(Silos.StockLocationMovement_ItemStockLocationList.Fields.STOCKTAKEREF)))
     Assert.Equal("H" & (firstUnit + 1), own(1).Field(Of String)(Silos.StockLocationMovement_ItemStockLocationList.Fields.TOHANDLINGUNITSTOCKLOCATIONNAME))
     Dim counted = dal.StockLocationMovement_StocktakeList.Get(stocktake, stocktakePlace).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(1, dal.StockTake.Get(stocktake).Data.Rows(0).Field(Of Integer?)(Silos.StockTake.Fields.STOCKLOCATIONMOVEMENTCOUNT))
     Assert.Equal({"C" & cage, "Unexpected"}, {counted.Field(Of String)(Silos.StockLocationMovement_StocktakeList.Fields.ITEMSTOCKLOCATIONNAME), counted.Field(Of String)(Silos.StockLocationMovement_StocktakeList.Fields.STOCKTAKEITEMSTATUSNAME)})
   End Sub
 

@@ -237,11 +237,11 @@ BEGIN
 END $$;
 
 -- Moves a stock item (cage, handling unit, delivery or dispatch pallet) into the place or handling unit
--- given (by ID, else only to LocationID), records the movement (with its transfer list), and takes what
+-- given (by ID, else only to LocationID), records the movement (with its transfer list and the stocktake it was counted on), and takes what
 -- stands in it along.
 CREATE FUNCTION dbo.stocklocation_move(parentid integer, id integer, typeid integer, tolocationid integer DEFAULT NULL,
         picklistid integer DEFAULT NULL) RETURNS void LANGUAGE plpgsql AS $$
-DECLARE v_item dbo.stocklocation; v_parent dbo.stocklocation; v_location integer;
+DECLARE v_item dbo.stocklocation; v_parent dbo.stocklocation; v_location integer; v_stocktake integer;
 BEGIN
     SELECT * INTO v_item FROM dbo.stocklocation s WHERE s.stocklocationid = $2;
     IF v_item.stocklocationid IS NULL OR v_item.stocklocationtypeid <> coalesce($3, v_item.stocklocationtypeid) THEN
@@ -252,13 +252,16 @@ BEGIN
         RAISE EXCEPTION '*''%'' cannot be moved into ''%''', v_item.stocklocationname, v_parent.stocklocationname;
     END IF;
     v_location := coalesce(v_parent.locationid, $4, v_item.locationid);
+    v_stocktake := (dbo.stocklocationmovement_stocktakeitem(v_item.stocklocationid, localtimestamp)).stocktakeid; -- scanned on an open stocktake (423)
     INSERT INTO dbo.stocklocationmovement (itemstocklocationid, movementtypeid, fromstocklocationstocklocationid, fromlocationid,
             tostocklocationstocklocationid, tolocationid, isstockcage, ishandlingunit, isdeliverypallet, isdispatchpallet,
-            itemstocklocationtypeid, picklistid, haspicklistid, picklistref, addeddatetime, addeddate, addedbyuid)
+            itemstocklocationtypeid, picklistid, haspicklistid, picklistref, addeddatetime, addeddate, addedbyuid,
+            stocktakeid, hasstocktakeid, stocktakeref)
     VALUES (v_item.stocklocationid, 2, v_item.parentstocklocationid, v_item.locationid, v_parent.stocklocationid, v_location,
             v_item.stocklocationtypeid = 3, v_item.stocklocationtypeid = 7, v_item.stocklocationtypeid = 2,
             v_item.stocklocationtypeid = 8, v_item.stocklocationtypeid, $5, CASE WHEN $5 IS NOT NULL THEN 1 ELSE 0 END,
-            (SELECT p.picklistref FROM dbo.picklist p WHERE p.picklistid = $5), localtimestamp, current_date, dbo.fn_CurrentDBUserID());
+            (SELECT p.picklistref FROM dbo.picklist p WHERE p.picklistid = $5), localtimestamp, current_date, dbo.fn_CurrentDBUserID(),
+            v_stocktake, CASE WHEN v_stocktake IS NOT NULL THEN 1 ELSE 0 END, (SELECT k.stocktakeref FROM dbo.stocktake k WHERE k.stocktakeid = v_stocktake));
     UPDATE dbo.stocklocation s SET parentstocklocationid = v_parent.stocklocationid, parentstocklocationname = v_parent.stocklocationname,
         locationid = v_location, handlingunitstocklocationid = CASE WHEN v_item.stocklocationtypeid = 7 THEN v_item.stocklocationid -- a unit is its own
             WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
