@@ -317,7 +317,7 @@ Public Class StockScreensTests
 
   ''' <summary>
   ''' Lookups and filters keep the rows they name (issues 48, 49): the movement types of assets and of stock items, the statuses of
-  ''' delivery pallets and cages and the lists filtered on them, a transfer list's Missing items, the open cages Add Stock Cage
+  ''' delivery pallets and cages and the lists filtered on them, a transfer list's Missing items (flagged Missing), the open cages Add Stock Cage
   ''' counts, the cage suggested for an asset and its place, the assets picked onto a dispatch pallet, and a transfer order's lines
   ''' with their current status, order, layer and the contract they go to.
   ''' </summary>
@@ -360,7 +360,9 @@ Public Class StockScreensTests
     Dim items = {cage, empty}.Select(Function(c) CInt(dal.PickListItem.Save(list, Nothing, "C" & c).ReturnValue)).ToList()
     Assert.True(dal.PickList_Confirm.Execute(list, False).Success)
     Assert.True(dal.PickListItem_Missing.Execute(items(1)).Success)
-    Assert.Equal({items(1)}, dal.PickListItem_List.Get(list, 4).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(Silos.PickListItem_List.Fields.PICKLISTITEMID)))
+    Dim missing = dal.PickListItem_List.Get(list, 4).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({items(1)}, {missing.Field(Of Integer)(Silos.PickListItem_List.Fields.PICKLISTITEMID)})
+    Assert.Equal({True, False}, {missing.Field(Of Boolean)(Silos.PickListItem_List.Fields.ISMISSING), missing.Field(Of Boolean)(Silos.PickListItem_List.Fields.ISOUTBOUND)})
 
     Dim dispatchOrder = CInt(RunSql(_db, "INSERT INTO dbo.DispatchOrder (ConsignmentClientID, DispatchOrderNo) VALUES (@p0, @p0) RETURNING DispatchOrderID", client))
     RunSql(_db, "UPDATE dbo.SalesOrderLine SET DispatchOrderID = @p0, DispatchApprovedStatusID = 1 WHERE SalesOrderID = @p1", dispatchOrder, order)

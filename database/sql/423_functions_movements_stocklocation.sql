@@ -51,13 +51,15 @@ RETURNS SETOF dbo."usp_getstocklocationstatus_row" LANGUAGE sql STABLE AS $$
     ORDER BY s."stocklocationstatusid"
 $$;
 
--- Silos/PickListItem_List: a transfer list's items, of the status chosen.
+-- Silos/PickListItem_List: a transfer list's items, of the status chosen; Outbound, Aborted and Missing by their status (the
+-- grid's Missing, Abort and their Undo buttons go by them).
 CREATE TYPE dbo."usp_getpicklistitem_list_row" AS ("fromstocklocationname" text, "itemstocklocationid" integer, "itemstocklocationname" text, "lastupdatedtext" text, "picklistid" integer, "picklistitemid" integer, "picklistitemstatusname" text, "trafficlightid" integer, "ishandlingunit" boolean, "isstockcage" boolean, "isoutbound" boolean, "isaborted" boolean, "ismissing" boolean, "picklistitemstatusid" integer, "isdispatchpallet" boolean, "isdeliverypallet" boolean, "salesorderid" integer);
 CREATE FUNCTION dbo."usp_getpicklistitem_list"("picklistid" integer DEFAULT NULL, "picklistitemstatusid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getpicklistitem_list_row" LANGUAGE sql STABLE AS $$
     SELECT t."fromstocklocationname", t."itemstocklocationid", t."itemstocklocationname", t."lastupdatedtext", t."picklistid", t."picklistitemid",
            (SELECT x."picklistitemstatusname" FROM dbo."picklistitemstatus" x WHERE x."picklistitemstatusid" = t."picklistitemstatusid"),
-           t."trafficlightid", t."ishandlingunit", t."isstockcage", t."isoutbound", t."isaborted", t."ismissing", t."picklistitemstatusid",
+           t."trafficlightid", t."ishandlingunit", t."isstockcage", coalesce(t."picklistitemstatusid" = 1, false),
+           coalesce(t."picklistitemstatusid" = 5, false), coalesce(t."picklistitemstatusid" = 4, false), t."picklistitemstatusid",
            t."isdispatchpallet", t."isdeliverypallet", t."salesorderid"
     FROM dbo."picklistitem" t
     WHERE ($1 IS NULL OR t."picklistid" = $1) AND ($2 IS NULL OR t."picklistitemstatusid" = $2)
