@@ -133,14 +133,16 @@ CREATE FUNCTION dbo.usp_ProcessStockLocation_GenerateStockCage(assetid integer D
         ownerclientid integer DEFAULT NULL, returnreasonid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
-DECLARE v_id integer := dbo.stocklocation_addstockcage($8, $7, $9);
+DECLARE v_id integer := dbo.stocklocation_addstockcage($8, $7, $9); a dbo.asset;
 BEGIN
-    UPDATE dbo.stocklocation s SET assetmatchtypeid = $2, stockcageassetmodelid = $3, assetmodelid = $3, assettypeid = $4,
-        consignmentclientid = $5, hascheckinphoto = coalesce($6, false), salesorderid = $10, stockcageservicecontractid = $11,
-        servicecontractid = $11, stockcageownerclientid = $12, ownerclientid = $12, stockcagereturnreasonid = $13,
-        returnreasonid = $13, isinternal = false, isnotinternal = true,
-        stockcageassetstatusid = CASE WHEN $11 IS NULL THEN 26 WHEN NOT coalesce($6, false) AND EXISTS (SELECT 1 FROM dbo.servicecontract c
-            WHERE c.servicecontractid = $11 AND c.ischeckinphotoreq) THEN 24 ELSE 9 END -- the status check-in gives its asset (220)
+    SELECT * INTO a FROM dbo.asset x WHERE x.assetid = $1; -- a cage made for an asset takes the settings not given from it
+    UPDATE dbo.stocklocation s SET assetmatchtypeid = $2, stockcageassetmodelid = coalesce($3, a.assetmodelid), assetmodelid = coalesce($3, a.assetmodelid),
+        assettypeid = coalesce($4, a.assettypeid), consignmentclientid = coalesce($5, a.consignmentclientid), hascheckinphoto = coalesce($6, false),
+        salesorderid = $10, stockcageservicecontractid = coalesce($11, a.servicecontractid), servicecontractid = coalesce($11, a.servicecontractid),
+        stockcageownerclientid = coalesce($12, a.compositeownerclientid), ownerclientid = coalesce($12, a.compositeownerclientid),
+        stockcagereturnreasonid = coalesce($13, a.returnreasonid), returnreasonid = coalesce($13, a.returnreasonid), isinternal = false, isnotinternal = true,
+        stockcageassetstatusid = CASE WHEN coalesce($11, a.servicecontractid) IS NULL THEN 26 WHEN NOT coalesce($6, false) AND EXISTS (SELECT 1 FROM dbo.servicecontract c
+            WHERE c.servicecontractid = coalesce($11, a.servicecontractid) AND c.ischeckinphotoreq) THEN 24 ELSE 9 END -- the status check-in gives its asset (220)
     WHERE s.stocklocationid = v_id;
 END $$;
 
@@ -235,11 +237,11 @@ BEGIN
 END $$;
 
 -- Moves a stock item (cage, handling unit, delivery or dispatch pallet) into the place or handling unit
--- given (by ID, else only to LocationID), records the movement (with its transfer list), and takes what
+-- given (by ID, else only to LocationID), records the movement (with its transfer list and the stocktake it was counted on), and takes what
 -- stands in it along.
 CREATE FUNCTION dbo.stocklocation_move(parentid integer, id integer, typeid integer, tolocationid integer DEFAULT NULL,
         picklistid integer DEFAULT NULL) RETURNS void LANGUAGE plpgsql AS $$
-DECLARE v_item dbo.stocklocation; v_parent dbo.stocklocation; v_location integer;
+DECLARE v_item dbo.stocklocation; v_parent dbo.stocklocation; v_location integer; v_stocktake integer;
 BEGIN
     SELECT * INTO v_item FROM dbo.stocklocation s WHERE s.stocklocationid = $2;
     IF v_item.stocklocationid IS NULL OR v_item.stocklocationtypeid <> coalesce($3, v_item.stocklocationtypeid) THEN
@@ -250,15 +252,19 @@ BEGIN
         RAISE EXCEPTION '*''%'' cannot be moved into ''%''', v_item.stocklocationname, v_parent.stocklocationname;
     END IF;
     v_location := coalesce(v_parent.locationid, $4, v_item.locationid);
+    v_stocktake := (dbo.stocklocationmovement_stocktakeitem(v_item.stocklocationid, localtimestamp)).stocktakeid; -- scanned on an open stocktake (423)
     INSERT INTO dbo.stocklocationmovement (itemstocklocationid, movementtypeid, fromstocklocationstocklocationid, fromlocationid,
             tostocklocationstocklocationid, tolocationid, isstockcage, ishandlingunit, isdeliverypallet, isdispatchpallet,
-            itemstocklocationtypeid, picklistid, haspicklistid, picklistref, addeddatetime, addeddate, addedbyuid)
+            itemstocklocationtypeid, picklistid, haspicklistid, picklistref, addeddatetime, addeddate, addedbyuid,
+            stocktakeid, hasstocktakeid, stocktakeref)
     VALUES (v_item.stocklocationid, 2, v_item.parentstocklocationid, v_item.locationid, v_parent.stocklocationid, v_location,
             v_item.stocklocationtypeid = 3, v_item.stocklocationtypeid = 7, v_item.stocklocationtypeid = 2,
             v_item.stocklocationtypeid = 8, v_item.stocklocationtypeid, $5, CASE WHEN $5 IS NOT NULL THEN 1 ELSE 0 END,
-            (SELECT p.picklistref FROM dbo.picklist p WHERE p.picklistid = $5), localtimestamp, current_date, dbo.fn_CurrentDBUserID());
+            (SELECT p.picklistref FROM dbo.picklist p WHERE p.picklistid = $5), localtimestamp, current_date, dbo.fn_CurrentDBUserID(),
+            v_stocktake, CASE WHEN v_stocktake IS NOT NULL THEN 1 ELSE 0 END, (SELECT k.stocktakeref FROM dbo.stocktake k WHERE k.stocktakeid = v_stocktake));
     UPDATE dbo.stocklocation s SET parentstocklocationid = v_parent.stocklocationid, parentstocklocationname = v_parent.stocklocationname,
-        locationid = v_location, handlingunitstocklocationid = CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
+        locationid = v_location, handlingunitstocklocationid = CASE WHEN v_item.stocklocationtypeid = 7 THEN v_item.stocklocationid -- a unit is its own
+            WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
         isparenthandlingunit = coalesce(v_parent.stocklocationtypeid = 7, false),
         stocklocationstocklocationid = CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.parentstocklocationid ELSE v_parent.stocklocationid END
     WHERE s.stocklocationid = v_item.stocklocationid;
@@ -418,7 +424,7 @@ CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlist"("salesorderid" int
 RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlist_row" LANGUAGE sql STABLE AS $$
     SELECT t."parentstocklocationname",
            t."salesorderid",
-           t."salesorderlinecount",
+           (SELECT count(*)::int FROM dbo.salesorderline l WHERE l.deliverypalletstocklocationid = t.stocklocationid), -- the lines checked in from it
            t."stocklocationid",
            t."stocklocationname",
            (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
@@ -434,6 +440,7 @@ RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlist_row" LANGUAGE sql STA
       AND ($1 IS NULL OR t."salesorderid" = $1)
       AND ($2 IS NULL OR t."locationid" = $2)
       AND ($3 IS NULL OR t."parentstocklocationid" = $3)
+      AND ($4 IS NULL OR t."stocklocationstatusid" = $4)
     ORDER BY t."stocklocationid"
 $$;
 
@@ -452,10 +459,12 @@ RETURNS SETOF dbo."usp_getstocklocation_handlingunit_row" LANGUAGE sql STABLE AS
            t."consignmentclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."isinternal",
-           t."stockcagecount",
-           t."stockcagemovementcount",
-           t."handlingunitmovementcount",
-           t."assetcount"
+           (SELECT count(*)::int FROM dbo.stocklocation c WHERE c.parentstocklocationid = t.stocklocationid AND c.stocklocationtypeid = 3),
+           -- its movement tabs' counts: the cages moved into or out of it, and its own moves
+           (SELECT count(*)::int FROM dbo."stocklocationmovement" m JOIN dbo."stocklocation" c ON c."stocklocationid" = m."itemstocklocationid"
+            WHERE c."stocklocationtypeid" = 3 AND t."stocklocationid" IN (m."fromstocklocationstocklocationid", m."tostocklocationstocklocationid")),
+           (SELECT count(*)::int FROM dbo."stocklocationmovement" m WHERE m."itemstocklocationid" = t."stocklocationid"),
+           (SELECT coalesce(sum(c.assetcount), 0)::int FROM dbo.stocklocation c WHERE c.parentstocklocationid = t.stocklocationid AND c.stocklocationtypeid = 3)
     FROM dbo."stocklocation" t
     WHERE t."stocklocationtypeid" = 7
       AND ($1 IS NULL OR t."stocklocationid" = $1)
@@ -509,8 +518,11 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcage_row" LANGUAGE sql STABLE AS $$
            t."stockcagestocklocationid",
            t."stockcageassetstatustrafficlightid",
            t."isstockcageforeignasset",
-           t."assetmovementcount",
-           t."stockcagemovementcount",
+           -- its movement tabs' counts: the asset movements into or out of it (423's Movement_StockCageAssetList), and its own moves
+           (SELECT count(*)::int FROM (SELECT m."stockcagestocklocationid" AS cageid, lag(m."stockcagestocklocationid")
+                OVER (PARTITION BY m."assetid" ORDER BY m."movementid") AS fromcageid FROM dbo."movement" m) m
+            WHERE t."stocklocationid" IN (m.cageid, m.fromcageid)),
+           (SELECT count(*)::int FROM dbo."stocklocationmovement" m WHERE m."itemstocklocationid" = t."stocklocationid"),
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."stockcagefailurecategoryid"),
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."stockcagemodelgroupid"),
            t."consignmentclientid",
@@ -631,6 +643,7 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE A
       AND ($10 IS NULL OR t."consignmentclientid" = $10)
       AND (nullif(btrim($11), '') IS NULL OR upper(dbo.stocklocation_fullname(t."handlingunitstocklocationid")) = upper(btrim($11)))
       AND ($12 IS NULL OR t."stocklocationstocklocationid" = $12)
+      AND ($13 IS NULL OR t."stocklocationstatusid" = $13)
       AND ($14 IS NULL OR t."assettypeid" = $14)
       AND ($19 IS NULL OR t."stockcageownerclientid" = $19)
       AND ($20 IS NULL OR t."stockcagereturnreasonid" = $20)
@@ -642,14 +655,17 @@ $$;
 
 -- (was generated) Silos/StockLocation_StockCageSimpleList
 CREATE TYPE dbo."usp_getstocklocation_stockcagesimplelist_row" AS ("handlingunitstocklocationid" integer, "stocklocationid" integer, "stocklocationname" text);
-CREATE FUNCTION dbo."usp_getstocklocation_stockcagesimplelist"()
+-- Each cage with the handling unit it stands in and each one it was moved into or out of (Handling Unit Details' cage filter).
+CREATE FUNCTION dbo."usp_getstocklocation_stockcagesimplelist"("handlingunitstocklocationid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocklocation_stockcagesimplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."handlingunitstocklocationid",
-           t."stocklocationid",
-           t."stocklocationname"
+    SELECT DISTINCT h.id, t."stocklocationid", t."stocklocationname"
     FROM dbo."stocklocation" t
-    WHERE t."stocklocationtypeid" = 3
-    ORDER BY t."stocklocationid"
+    CROSS JOIN LATERAL (SELECT t."handlingunitstocklocationid" AS id
+                        UNION SELECT u."stocklocationid" FROM dbo."stocklocationmovement" m JOIN dbo."stocklocation" u
+                            ON u."stocklocationid" IN (m."fromstocklocationstocklocationid", m."tostocklocationstocklocationid") AND u."stocklocationtypeid" = 7
+                        WHERE m."itemstocklocationid" = t."stocklocationid") h
+    WHERE t."stocklocationtypeid" = 3 AND ($1 IS NULL OR h.id = $1)
+    ORDER BY t."stocklocationid", h.id
 $$;
 
 -- (was generated) Silos/StockLocation_StockTakeSearch
