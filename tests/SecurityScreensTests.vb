@@ -214,6 +214,39 @@ Public Class SecurityScreensTests
     WaitUntil(Function() APSV.DataLayer.ReturnReason.Get().Data.AsEnumerable().Any(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME) = typed), "the saved reason")
   End Sub
 
+  ''' <summary>Manufacturer Models: Cancel with a half-entered new row (an asset type chosen, the model next) drops the row
+  ''' and unlocks the screen at once.</summary>
+  <Fact>
+  Public Sub ManufacturerModelsCancelOfAHalfEnteredRowUnlocksTheScreen()
+    Dim maker = CInt(RunSql(_db, "SELECT dbo.usp_SaveManufacturer(NULL, @p0)", "Maker " & Guid.NewGuid().ToString("N").Substring(0, 6)))
+    RunSql(_db, "SELECT dbo.usp_SaveManufacturerModel((SELECT min(AssetModelID) FROM dbo.AssetModel), @p0)", maker)
+    Dim screen = OpenScreen(Of GALROREN.Main.Screens.ManufacturerModel.List.Fields)("ManufacturerModel_List")
+    OnUI(_form, Function()
+                  screen.ManufacturerIDFilterComboBox.SelectedValue = maker
+                  Return True
+                End Function)
+    Press(_form, screen.FilterPanelFilterButton)
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() screen.Grid.Data IsNot Nothing AndAlso screen.Grid.Data.Rows.Count = 1), "the maker's model")
+    OnUI(_form, Function()
+                  Dim view = Descendants(screen.Grid).OfType(Of DataGridView)().First()
+                  view.Focus()
+                  view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(GALROREN.Common.DAL.Silos.ManufacturerModel.Fields.ASSETTYPEID)
+                  CType(view.EditingControl, ComboBox).SelectedIndex = 0
+                  view.NotifyCurrentCellDirty(True)
+                  view.CommitEdit(DataGridViewDataErrorContexts.Commit)
+                  view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(GALROREN.Common.DAL.Silos.ManufacturerModel.Fields.ASSETMODELID)
+                  view.BeginEdit(True)
+                  Return True
+                End Function)
+    Assert.True(OnUI(Of Boolean)(_form, Function() App.MainForm.IsModal))
+    ' The click moves the focus to Cancel first: the grid's Leave drops the blank row started.
+    OnUI(_form, Function() CType(screen.GridCancelButton.ButtonControl, Control).Focus())
+    Press(_form, screen.GridCancelButton)
+    Assert.Same(screen, OnUI(_form, Function() CType(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow)?.Configuration.Fields))
+    Assert.False(OnUI(Of Boolean)(_form, Function() App.MainForm.IsModal))
+    Assert.Equal(1, OnUI(_form, Function() screen.Grid.Data.Rows.Count))
+  End Sub
+
   <Fact>
   Public Sub RolePermissionEditorSavesThePermissionTypeTheListShows()
     Dim grid = OpenScreen(Of GALROREN.Main.Screens.DBUserRoleSecurity.List.Fields)("DBUserRoleSecurity_List").Grid

@@ -166,17 +166,22 @@ CREATE TYPE dbo.EventLog_row AS (EventDate timestamp, EventLogID integer, EventN
 
 -- Silos/EventLog.Get
 CREATE FUNCTION dbo.usp_System_GetEventLog(EventLogID integer DEFAULT NULL)
-RETURNS SETOF dbo.EventLog_row LANGUAGE sql STABLE AS $$
+RETURNS SETOF dbo.EventLog_row LANGUAGE plpgsql STABLE AS $$
+BEGIN
+    -- plpgsql: DBSchedule and DBScheduler are made later (200_tables_silos.sql).
+    RETURN QUERY
     SELECT e.EventDate, e.EventLogID, e.EventName,
            extract(epoch FROM coalesce(e.EndLocalDateTime, localtimestamp) - e.StartLocalDateTime)::integer,
            e.EventStatusID, e.ScheduleID IS NOT NULL, e.EventName, e.JobID, e.Notes, e.ScheduleDateTime,
-           e.ScheduleID, NULL::text, e.SchedulerID,
+           e.ScheduleID, d.ScheduleName, e.SchedulerID,
            CASE e.EventStatusID WHEN 2 THEN 1 WHEN 1 THEN 2 ELSE 3 END,
-           e.UserName, e.EndLocalDateTime, e.StartLocalDateTime, s.EventStatusName, NULL::text
+           e.UserName, e.EndLocalDateTime, e.StartLocalDateTime, s.EventStatusName, r.SchedulerName
     FROM dbo.EventLog e JOIN dbo.EventStatus s ON s.EventStatusID = e.EventStatusID
+    LEFT JOIN dbo.DBSchedule d ON d.ScheduleID = e.ScheduleID
+    LEFT JOIN dbo.DBScheduler r ON r.SchedulerID = e.SchedulerID
     WHERE $1 IS NULL OR e.EventLogID = $1
-    ORDER BY e.EventLogID DESC
-$$;
+    ORDER BY e.EventLogID DESC;
+END $$;
 
 -- Silos/EventLog.Save: starts an event (In Progress) and hands back its EventLogID.
 CREATE FUNCTION dbo.usp_System_SaveEventLog(INOUT EventLogID integer DEFAULT NULL, EventName text DEFAULT NULL,

@@ -411,16 +411,31 @@ Namespace Telerik.WinControls.UI.Docking
             Next
         End Sub
 
+        ''' <summary>Takes a window's tab out. Another window's tab taken out leaves the active window as it is and raises
+        ''' nothing; the active window's makes the tab now selected the active one, shown, and raises ActiveWindowChanged.</summary>
         Friend Sub RemoveWindow(window As DockWindow)
             If Not _windows.Contains(window) Then Exit Sub
+            Dim active = ActiveWindow
             _windows.Remove(window)
             If window.Page IsNot Nothing Then
                 window.Page.Controls.Remove(window)
-                MainDocumentStrip.Tabs.TabPages.Remove(window.Page)
+                ' Mono's tab control raises a selection change when a page before the selected one goes, the same page
+                ' staying selected; none when the selected page goes, though the next page takes its place.
+                _isActivating = True
+                Try
+                    MainDocumentStrip.Tabs.TabPages.Remove(window.Page)
+                Finally
+                    _isActivating = False
+                End Try
                 window.Page.Dispose()
             End If
             window.Page = Nothing
             window.DockManager = Nothing
+            If active IsNot window Then Exit Sub
+            ' As in ActivateWindow, the page selected in place of the removed one is shown.
+            Dim shown = ActiveWindow
+            shown?.Page.Show()
+            RaiseEvent ActiveWindowChanged(Me, New DockWindowEventArgs(shown))
         End Sub
 
         Private Sub Tabs_Selecting(sender As Object, e As TabControlCancelEventArgs)

@@ -91,6 +91,9 @@ Namespace Telerik.WinControls.UI
         End Function
 
         Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As TypeConverter, valueTypeConverter As TypeConverter) As Object
+            ' Nothing chosen (a drop-down with no choices, a new row's model before its type) is no value: Mono's cell
+            ' fails to parse it, so the cell could not be left.
+            If formattedValue Is Nothing OrElse Object.Equals(formattedValue, "") Then Return DBNull.Value
             Dim column = TryCast(OwningColumn, DataGridViewComboBoxColumn)
             Dim row = Choice(column, formattedValue, column?.DisplayMember)
             If row IsNot Nothing AndAlso row.Table.Columns.Contains(column.ValueMember) Then Return row(column.ValueMember)
@@ -511,13 +514,13 @@ Namespace Telerik.WinControls.UI
 
         Public Event SelectedValueChanged As EventHandler
         Public Event SelectedIndexChanged As EventHandler
+        Private _isClearing As Boolean
 
         Public Sub New()
             Controls.Add(ComboControl)
             Height = ComboControl.PreferredHeight
             AddHandler ComboControl.SelectedIndexChanged, Sub(s, e)
-                                                              RaiseEvent SelectedIndexChanged(Me, e)
-                                                              RaiseEvent SelectedValueChanged(Me, e)
+                                                              If Not _isClearing Then RaiseSelectionChanged(e)
                                                           End Sub
             AddHandler ComboControl.KeyDown, Sub(s, e) OnKeyDown(e)
             AddHandler ComboControl.PreviewKeyDown, Sub(s, e) OnPreviewKeyDown(e)
@@ -529,6 +532,11 @@ Namespace Telerik.WinControls.UI
                                                End If
                                            End Sub
             AddHandler ComboControl.MouseClick, Sub(s, e) OnClick(e)
+        End Sub
+
+        Private Sub RaiseSelectionChanged(e As EventArgs)
+            RaiseEvent SelectedIndexChanged(Me, e)
+            RaiseEvent SelectedValueChanged(Me, e)
         End Sub
 
         Public Property DataSource As Object
@@ -564,7 +572,7 @@ Namespace Telerik.WinControls.UI
             End Get
             Set(value As Object)
                 If value Is Nothing OrElse value Is DBNull.Value Then
-                    ComboControl.SelectedIndex = -1
+                    SelectedIndex = -1
                 Else
                     ComboControl.SelectedValue = value
                 End If
@@ -576,7 +584,21 @@ Namespace Telerik.WinControls.UI
                 Return ComboControl.SelectedIndex
             End Get
             Set(value As Integer)
-                ComboControl.SelectedIndex = value
+                If value >= 0 Then
+                    ComboControl.SelectedIndex = value
+                    Exit Property
+                End If
+                ' Mono moves a bound list's position to -1, which it takes as 0, and so selects the first item again;
+                ' the position now at 0 stays there when the choice is cleared a second time. One change is raised.
+                Dim wasSelected = ComboControl.SelectedIndex >= 0
+                _isClearing = True
+                Try
+                    ComboControl.SelectedIndex = -1
+                    If ComboControl.SelectedIndex >= 0 Then ComboControl.SelectedIndex = -1
+                Finally
+                    _isClearing = False
+                End Try
+                If wasSelected Then RaiseSelectionChanged(EventArgs.Empty)
             End Set
         End Property
 

@@ -74,12 +74,12 @@ Namespace Layout.Tabs
             ' The window goes back in the tabs' order among the windows shown.
             Dim selected = TabDock.ActiveWindow
             Dim later = _tabs.Skip(_tabs.IndexOf(t) + 1).Where(Function(x) x.Window IsNot Nothing AndAlso TabDock.DockWindows(x.Window.Name) IsNot Nothing).ToList()
-            For Each x In later
-                x.Window.Hide()
-            Next
-            ' Showing a tab is not the user changing tabs: no TabChanged while the windows are added.
+            ' Showing a tab is not the user changing tabs: no TabChanged while the windows are taken out and added.
             _isSelecting = True
             Try
+                For Each x In later
+                    x.Window.Hide()
+                Next
                 TabDock.AddDocument(t.Window)
                 For Each x In later
                     TabDock.AddDocument(x.Window)
