@@ -173,6 +173,10 @@ Public Class SecurityScreensTests
     Assert.Equal(roleID, OnUI(_form, Function() users.UserRoleIDFilterComboBox.SelectedValue))
     Assert.Contains(name, OnUI(_form, Function() users.Grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.DBUser_List.Fields.USERNAME)).ToList()))
     Assert.All(OnUI(_form, Function() users.Grid.Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(GALROREN.Common.DAL.Silos.DBUser_List.Fields.USERROLEID)).ToList()), Sub(id) Assert.Equal(roleID, id))
+    ' Clear with the focus in the role box empties it.
+    OnUI(_form, Function() Descendants(users.UserRoleIDFilterComboBox).OfType(Of ComboBox)().First().Focus())
+    Press(_form, users.FilterPanelClearButton)
+    Assert.Equal((Nothing, ""), OnUI(_form, Function() (users.UserRoleIDFilterComboBox.SelectedValue, Descendants(users.UserRoleIDFilterComboBox).OfType(Of ComboBox)().First().Text)))
   End Sub
 
   <Fact>
@@ -282,8 +286,12 @@ Public Class SecurityScreensTests
     Dim dialog = App.MainForm.CurrentDialog
     Assert.Contains("logged by the test", OnUI(dialog, Function() CStr(fields.ErrorTextTextBox.Value)))
     Press(dialog, fields.MainCancelButton)
+    ' A scheduled run names its schedule and scheduler.
+    Dim run = CInt(RunSql(_db, "SELECT dbo.usp_System_SaveEventLog(EventName => @p0, ScheduleID => 772, SchedulerID => 1)", eventName))
     Dim events = OpenScreen(Of GALROREN.Main.Screens.EventLog.List.Fields)("EventLog_List").Grid
     WaitUntil(Function() OnUI(Of Boolean)(_form, Function() events.Data IsNot Nothing), "the event log")
+    Dim row = OnUI(_form, Function() events.Data.AsEnumerable().First(Function(r) r.Field(Of Integer)(GALROREN.Common.DAL.Silos.EventLog.Fields.EVENTLOGID) = run))
+    Assert.Equal(("Every 5 minutes", "Scheduler"), (row.Field(Of String)(GALROREN.Common.DAL.Silos.EventLog.Fields.SCHEDULENAME), row.Field(Of String)(GALROREN.Common.DAL.Silos.EventLog.Fields.SCHEDULERNAME)))
   End Sub
 
   <Fact>

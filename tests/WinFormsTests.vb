@@ -241,10 +241,12 @@ Public Class WinFormsScreenTests
     Implements IClassFixture(Of LoggedInWindow)
 
     Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+    Private ReadOnly _db As DatabaseFixture
 
     Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
         window.LogIn(db)
         _form = window.Form
+        _db = db
     End Sub
 
     Private Sub ClickMenuItem(name As String)
@@ -252,12 +254,52 @@ Public Class WinFormsScreenTests
     End Sub
 
     ''' <summary>Tools > Cache > Redraw Next View on Users, then Security > Users again: the screen is built afresh.</summary>
+    ''' <summary>The tab that takes the closed one's place is shown.</summary>
     <Fact>
     Public Sub RedrawNextViewBuildsTheScreenAfreshWhenItIsOpenedAgain()
         Dim first = OpenScreen(Of GALROREN.Main.Screens.DBUser.List.Fields)(_form, Sub() ClickMenuItem("DBUser_List"))
+        OpenScreen(Of GALROREN.Main.Screens.DBUserRole.List.Fields)(_form, Sub() ClickMenuItem("DBUserRole_List"))
+        OpenScreen(Of GALROREN.Main.Screens.DBUser.List.Fields)(_form, Sub() ClickMenuItem("DBUser_List"))
         _form.Invoke(Sub() ClickMenuItem("RedrawNextView"))
+        Assert.True(OnUI(_form, Function() _form.ScreenDock.ActiveWindow IsNot Nothing AndAlso _form.ScreenDock.ActiveWindow.Visible))
         Dim second = OpenScreen(Of GALROREN.Main.Screens.DBUser.List.Fields)(_form, Sub() ClickMenuItem("DBUser_List"))
         Assert.NotSame(first, second)
+    End Sub
+
+    ''' <summary>Service Contract Details: V on Service Steps leaves that tab alone in front until Save, which stores the
+    ''' new order and shows the tabs again; a Contract Settings tick stays and is saved.</summary>
+    <Fact>
+    Public Sub ServiceContractTabEditHidesTheOtherTabsUntilSaved()
+        Dim client = NewClient(_db, "Tabs client")
+        Dim contract = CInt(RunSql(_db, "SELECT dbo.usp_SaveServiceContract(AssetTypeID => 1, ClientID => @p0, IsActive => true, ServiceContractName => 'Tabs', ServiceTypeID => 3)", client))
+        For Each stepName In {"First", "Second"}
+            RunSql(_db, "SELECT dbo.usp_SaveServiceItem(ServiceContractID => @p0, ServiceItemName => @p1, ServiceItemTypeID => 1, IsActive => true)", contract, stepName)
+        Next
+        Dim screen = OpenScreen(Of GALROREN.Main.Screens.ServiceContract.Details.Fields)(_form, Sub() App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.ServiceContract.Details.Configuration), New GALROREN.Main.Screens.ServiceContract.Details.SpawnParameters With {.ServiceContractID = contract}, False))
+        Dim shown = Function() OnUI(_form, Function() screen.Tabs.TabDock.DockWindows.Count)
+        Dim allTabs = shown()
+        Dim act = Sub(a As Action) OnUI(_form, Function()
+                                                   a()
+                                                   Return True
+                                               End Function)
+        act(Sub() screen.Tabs.SelectTab("ServiceItem"))
+        WaitUntil(Function() OnUI(Of Boolean)(_form, Function() screen.ServiceItemGrid.Data IsNot Nothing AndAlso screen.ServiceItemGrid.Data.Rows.Count = 2), "the service steps")
+        act(Sub()
+                Dim view = Descendants(screen.ServiceItemGrid).OfType(Of System.Windows.Forms.DataGridView)().First()
+                view.CurrentCell = view.Rows(0).Cells("COLUMN_SORTORDERDOWNBUTTON")
+                GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellEventArgs(view.Columns("COLUMN_SORTORDERDOWNBUTTON").Index, 0)})
+            End Sub)
+        Assert.Equal((1, "ServiceItem"), OnUI(_form, Function() (screen.Tabs.TabDock.DockWindows.Count, screen.Tabs.SelectedTab)))
+        act(Sub() screen.ServiceItemSaveButton.ButtonControl.PerformClick())
+        Assert.Equal(allTabs, shown())
+        Assert.Equal("Second", RunSql(_db, "SELECT ServiceItemName FROM dbo.ServiceItem WHERE ServiceContractID = @p0 AND SortOrder = 1", contract))
+
+        act(Sub() screen.Tabs.SelectTab("ServiceContract_CheckIn"))
+        act(Sub() screen.IsAssetModelReqCheckBox.IsChecked = True)
+        Assert.Equal((1, True), OnUI(_form, Function() (screen.Tabs.TabDock.DockWindows.Count, screen.IsAssetModelReqCheckBox.IsChecked.Value)))
+        act(Sub() screen.ServiceContract_CheckInSaveButton.ButtonControl.PerformClick())
+        Assert.Equal(allTabs, shown())
+        Assert.Equal(True, RunSql(_db, "SELECT IsAssetModelReq FROM dbo.ServiceContract WHERE ServiceContractID = @p0", contract))
     End Sub
 
     ''' <summary>Client Report Text with typing not yet saved: a click on another tab is refused and the typing stays;
