@@ -150,14 +150,19 @@ Public Class ForeignAssetTests
     Assert.Equal($"11//1/{owner},10/5//", RunSql(_db, "SELECT string_agg(concat_ws('/', AssetMatchTypeID, coalesce(ForeignAssetStatusID::text, ''), coalesce(RepatAssetStatusID::text, ''), coalesce(CompositeOwnerClientID::text, '')), ',' ORDER BY AssetSerialNo) FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0 AND AssetSerialNo LIKE 'LIB%'", orderId))
 
     Assert.Equal(2, dal.SalesOrderLine_ForeignAssetDecisionReviewList.Get(ConsignmentClientID:=client).Data.Rows.Count)
+    ' the breakdowns' status filters: the consignment client's stages, the originator's
+    Dim statuses = Function(consignment As Boolean) dal.ForeignAssetStatus.Get(consignment, Not consignment).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("FOREIGNASSETSTATUSNAME")).ToArray()
+    Assert.Equal({"Consignment Email Not Sent", "Consignment Email Sent", "Consignment Import In Progress", "Consignment Decision In Progress"}, statuses(True))
+    Assert.Equal("Originator Email Not Sent", statuses(False).First())
     Assert.Equal("LIB2-" & tag, dal.SalesOrderLine_ForeignAssetDecisionReviewList.Get(ConsignmentClientID:=client, ForeignAssetDecisionID:=3).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
   End Sub
 
   ''' <summary>
   ''' A line checked in on a Repatriation contract awaits its suggested owner's e-mail, which Email All Suggested
-  ''' finds; it is no pending foreign asset, and the owner's Repat Asset Breakdown has it, not the consignor's plain
-  ''' line. The owner's committed action file puts it in Repat Assets (Decision), offered the owner's contract, and
-  ''' Apply All of Destruction Approved approves it for destruction; the owner's undo import takes that back.
+  ''' finds; it is no pending foreign asset, and the owner's Repat Asset Breakdown has it, where it stands (the cage's
+  ''' place and layer), not the consignor's plain line. The owner's committed action file puts it in Repat Assets (Decision), offered the owner's contract, and
+  ''' Apply All of Destruction Approved approves it for destruction, as Repat Decision Review (the user's last decisions,
+  ''' by decision) and the action's lines show; the owner's undo import takes that back.
   ''' </summary>
   <Fact>
   Public Sub RepatriationLineAwaitsItsSuggestedOwnerUntilTheOwnersDecision()
@@ -167,14 +172,19 @@ Public Class ForeignAssetTests
     Dim contract = CInt(RunSql(_db, "INSERT INTO dbo.ServiceContract (ServiceContractName, ClientID, IsRepatriation, IsActive) VALUES ('Repat', @p0, true, true) RETURNING ServiceContractID", client))
     Dim orderId = CInt(RunSql(_db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo) VALUES (@p0, @p0) RETURNING SalesOrderID", client))
     Dim lineId = CInt(RunSql(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, SuggestedOwnerClientID) VALUES (@p0, @p1, @p2) RETURNING SalesOrderLineID", orderId, serial, owner))
-    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=orderId, AssetSerialNo:=serial, SalesOrderLineID:=lineId, ServiceContractID:=contract, AssetTypeID:=1).Success)
+    ' checked in to a cage standing in a warehouse place (Data Admin > Stock Locations)
+    Dim place = "P" & serial
+    RunSql(_db, "SELECT dbo.usp_SaveStockLocation_StockLocation(true, 1, NULL, @p0)", place)
+    Dim cage = "C" & CInt(RunSql(_db, "SELECT dbo.usp_ProcessStockLocation_AddStockCage(layercount => 1, parentstocklocationname => @p0)", place))
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=orderId, AssetSerialNo:=serial, SalesOrderLineID:=lineId, ServiceContractID:=contract, AssetTypeID:=1, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
     Dim plainOrder = CheckInOrder(_db, dal, client, Nothing, Nothing, "PLN-" & serial)
     For Each id In {orderId, plainOrder}
       Assert.True(dal.SalesOrder_CalcTotals.Execute(id, Nothing, Nothing, Nothing, False, Nothing).Success)
     Next
     Assert.Equal(0, dal.SalesOrderLine_ForeignAssetPendingSummaryList.Get(client).Data.Rows.Count)
     Assert.Equal(0, dal.SalesOrderLine_RepatList.Get(CompositeOwnerClientID:=client).Data.Rows.Count)
-    Assert.Equal(serial, dal.SalesOrderLine_RepatList.Get(CompositeOwnerClientID:=owner).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
+    Dim breakdown = dal.SalesOrderLine_RepatList.Get(CompositeOwnerClientID:=owner).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({serial, place, cage & " - L1"}, {breakdown.Field(Of String)("ASSETSERIALNO"), breakdown.Field(Of String)("STOCKLOCATIONSTOCKLOCATIONNAME"), breakdown.Field(Of String)("STOCKLOCATIONNAME")})
     Dim ownerContract = CInt(RunSql(_db, "INSERT INTO dbo.ServiceContract (ServiceContractName, ClientID, AssetTypeID, IsActive, IsConfirmed, IsDefault) VALUES ('Owned', @p0, 1, true, true, true) RETURNING ServiceContractID", owner))
     Assert.True(dal.Contact.Save(Nothing, owner, Nothing, Nothing, "own@example.com", Nothing, "Own", True, False, "Er", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, True, False, False).Success)
 
@@ -189,6 +199,11 @@ Public Class ForeignAssetTests
     Assert.Equal({serial, CStr(ownerContract)}, {inDecision.Field(Of String)("ASSETSERIALNO"), CStr(inDecision.Field(Of Integer?)("SERVICECONTRACTID"))})
     Assert.True(dal.SalesOrderLine_RepatAssetDecision.Execute(OwnerClientID:=owner, RepatAssetDecisionID:=CInt(Constants.Enums.RepatAssetDecision.DestructionApproved)).Success)
     Assert.Equal(CInt(Constants.Enums.RepatAssetStatus.ApprovedForDestruction), RunSql(_db, "SELECT RepatAssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId))
+    ' Repat Decision Review and the action's lines
+    Dim reviewed = Function(decision As Integer?, isLast As Boolean) dal.SalesOrderLine_RepatAssetDecisionReviewList.Get(OwnerClientID:=owner, CompositeRepatAssetDecisionID:=decision, IsCompositeLastRepatAssetDecision:=isLast).Data.Rows.Count
+    Assert.Equal({1, 1, 0}, {reviewed(Nothing, True), reviewed(CInt(Constants.Enums.RepatAssetDecision.DestructionApproved), False), reviewed(CInt(Constants.Enums.RepatAssetDecision.DispatchRequired), False)})
+    Assert.Equal(serial, dal.SalesOrderLine_RepatAssetActionList.Get(CInt(action.ReturnValue)).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
+    Assert.Empty(dal.SalesOrderLine_RepatAssetActionList.Get(CInt(action.ReturnValue) + 1000).Data.Rows.Cast(Of DataRow)())
 
     ' The undo import's rows as ExcelImport_UndoRepatAssetAction bulk-copies them; Confirm commits them.
     RunSql(_db, "INSERT INTO dbo.UndoRepatAssetActionImport (""RowNo"", ""AssetSerialNo"", ""OwnerClientID"") VALUES (1, @p0, @p1)", serial, owner)

@@ -62,14 +62,21 @@ Public Class OrdersTests
     _db = db
   End Sub
 
-  ''' <summary>Client Details' Contacts grid names a contact saved by Contact.Editor by its first and last name.</summary>
+  ''' <summary>Client Details' Contacts grid names a contact saved by Contact.Editor by its first and last name; the editor
+  ''' reads that name and its address's short text (Address.Editor's too).</summary>
   <Fact>
   Public Sub ContactSavedByItsEditorIsListedByName()
     Dim dal = OpenDataLayer(_db)
     Dim clientId = NewOrder(_db, "Contact client").ClientID
-    Assert.True(dal.Contact.Save(Nothing, clientId, Nothing, Nothing, "ann@example.com", Nothing, "Ann", True, True, "Smith", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, False, False, False).Success)
+    Dim address = CInt(dal.Address.Save("9 Mill Lane", Nothing, Nothing, Nothing, Nothing, "CV1 2AB", "Coventry").ReturnValue)
+    Dim saved = dal.Contact.Save(address, clientId, Nothing, Nothing, "ann@example.com", Nothing, "Ann", True, True, "Smith", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, False, False, False)
+    Assert.True(saved.Success, saved.ErrorMessage)
     Dim row = dal.Contact_List.Get(clientId, False).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal("Ann Smith", row.Field(Of String)(GALROREN.Common.DAL.Silos.Contact_List.Fields.CONTACTNAME))
+    Dim contact = dal.Contact.Get(CInt(saved.ReturnValue))
+    Assert.Equal({"Ann Smith", "9 Mill Lane, Coventry, CV1 2AB", "9 Mill Lane, Coventry, CV1 2AB"},
+                 {contact.GetSingleValue(Of String)(Silos.Contact.Fields.CONTACTNAME), contact.GetSingleValue(Of String)(Silos.Contact.Fields.SHORTADDRESS),
+                  dal.Address.Get(address).GetSingleValue(Of String)(Silos.Address.Fields.SHORTADDRESS)})
   End Sub
 
   ''' <summary>The order summary e-mails go to the order client's active Consignment Summary Report Recipient
@@ -173,6 +180,85 @@ Public Class OrdersTests
     Assert.True(dal.SalesOrderLoad_Cancel.Execute(CInt(saved.ReturnValue)).Success)
     dal.ExpireAllCache()
     Assert.StartsWith(Date.Now.ToString("dd/MM/yyyy"), dal.SalesOrderLoad.Get(CInt(saved.ReturnValue)).GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.CANCELLEDTEXT))
+  End Sub
+
+  ''' <summary>Consignment Loads: the list keeps the loads its filters ask (an order's, a client's, a haulier type's, a load
+  ''' number, the open or cancelled ones, scheduled delivery dates) with their number, originators and last update; the load
+  ''' selector finds an open load by its booking ref; Load Details offers the hauliers of its load type and lists its orders
+  ''' with the load's delivery date.</summary>
+  <Fact>
+  Public Sub ConsignmentLoadsListKeepsTheLoadsItsFiltersAsk()
+    Dim dal = OpenDataLayer(_db)
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim a = NewOrder(_db, "Load client " & tag), b = NewOrder(_db, "Load other " & tag)
+    Scalar(_db, "UPDATE dbo.SalesOrder SET OriginatorClientID = @p1 WHERE SalesOrderID = @p0", a.SalesOrderID, b.ClientID)
+    Dim haulier = CInt(Scalar(_db, "INSERT INTO dbo.Haulier (HaulierName, HaulierTypeID, IsActive, LoadTypeID) VALUES (@p0, 3, true, 2) RETURNING HaulierID", "Kite " & tag))
+    Dim day = Date.Today.AddDays(300 + New Random().Next(3000))
+    Dim load = Function(ref As String, haulierId As Integer?, loadType As Integer, delivery As Date) CInt(dal.SalesOrderLoad.Save(Nothing, ref & tag, haulierId, loadType, Nothing, Nothing, "KX21", Nothing, delivery).ReturnValue)
+    Dim l1 = load("HB-", Nothing, 1, day), l2 = load("HC-", haulier, 2, day.AddDays(3)), l3 = load("HD-", Nothing, 1, day)
+    Assert.True(dal.SalesOrder_SalesOrderLoadID.Save(a.SalesOrderID, l1).Success)
+    Assert.True(dal.SalesOrder_SalesOrderLoadID.Save(b.SalesOrderID, l2).Success)
+    Assert.True(dal.SalesOrderLoad_Cancel.Execute(l3).Success)
+    dal.ExpireAllCache()
+
+    Dim ids = Function(c As Framework.CacheItem) c.Data.AsEnumerable().Select(Function(r) CInt(r("SalesOrderLoadID"))).ToArray()
+    Assert.Equal({l1}, ids(dal.SalesOrderLoad_List.Get(FilterSalesOrderID:=a.SalesOrderID)))
+    Assert.Equal({l2}, ids(dal.SalesOrderLoad_List.Get(FilterConsignmentClientID:=b.ClientID)))
+    Assert.Equal({l2}, ids(dal.SalesOrderLoad_List.Get(HaulierTypeID:=3, ScheduledDeliveryDateFrom:=day)))
+    Assert.Equal({l1}, ids(dal.SalesOrderLoad_List.Get(LoadNo:=l1)))
+    Assert.Equal({l1, l2}, ids(dal.SalesOrderLoad_List.Get(FilterSalesOrderLoadStatusID:=-1, ScheduledDeliveryDateFrom:=day, ScheduledDeliveryDateTo:=day.AddDays(3))))
+    Assert.Equal({l1, l3}, ids(dal.SalesOrderLoad_List.Get(ScheduledDeliveryDateFrom:=day, ScheduledDeliveryDateTo:=day.AddDays(1))))
+    Assert.Equal({l3}, ids(dal.SalesOrderLoad_List.Get(FilterSalesOrderLoadStatusID:=6, ScheduledDeliveryDateFrom:=day)))
+    Dim row = dal.SalesOrderLoad_List.Get(LoadNo:=l1).Data.Rows(0)
+    Assert.Equal(l1, row.Field(Of Integer)("LoadNo"))
+    Assert.Equal(CStr(Scalar(_db, "SELECT ClientName FROM dbo.Client WHERE ClientID = @p0", b.ClientID)), row.Field(Of String)("OriginatorClientNameText"))
+    Assert.Contains(Date.Now.ToString("dd/MM/yyyy"), row.Field(Of String)("LastUpdatedText"))
+
+    Assert.Equal({l2}, ids(dal.SalesOrderLoad_Search.Get("hc-" & tag, True, Nothing)))
+    Assert.Empty(ids(dal.SalesOrderLoad_Search.Get("HD-" & tag, True, Nothing)))
+    Dim hauliers = Function(loadType As Integer) dal.Haulier_BySalesOrderLoadTypeID.Get(True, loadType).Data.AsEnumerable().Select(Function(r) CInt(r("HaulierID")))
+    Assert.Contains(haulier, hauliers(2))
+    Assert.DoesNotContain(haulier, hauliers(1))
+    Dim order = dal.SalesOrder_SalesOrderLoadList.Get(l1).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(day, order.Field(Of Date)("ScheduledDeliveryDate"))
+    Assert.True(order.Field(Of Boolean)("IsNotDelivered"))
+  End Sub
+
+  ''' <summary>Consignment Order Details: the collection address drop-down offers the originator's addresses by their short
+  ''' text; the Asset Types tab lists every type, ticked (with when) once saved so; the Files tab names a file and when it
+  ''' was saved; Add Consignment reads what the order's type and invoice requirement say of it.</summary>
+  <Fact>
+  Public Sub OrderDetailsTabsReadTheirAddressesAssetTypesAndFiles()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Order tabs " & Guid.NewGuid().ToString("N"))
+    Dim other = NewOrder(_db, "Order tabs other " & Guid.NewGuid().ToString("N"))
+    Dim address = Function(line1 As String, clientId As Integer)
+                    Dim id = CInt(dal.Address.Save(line1, Nothing, Nothing, Nothing, Nothing, "CV1 2AB", "Coventry").ReturnValue)
+                    Scalar(_db, "UPDATE dbo.Address SET ClientID = @p1 WHERE AddressID = @p0", id, clientId)
+                    Return id
+                  End Function
+    Dim mine = address("9 Mill Lane", order.ClientID)
+    Call address("1 Other Road", other.ClientID)
+    Dim offered = dal.Address_BySalesOrderID.Get(order.ClientID, Nothing).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({CStr(mine), "9 Mill Lane, Coventry, CV1 2AB"}, {CStr(offered("AddressID")), offered.Field(Of String)("ShortAddressText")})
+
+    Assert.True(dal.SalesOrderAssetType.Execute(1, Nothing, order.SalesOrderID, True).Success)
+    dal.ExpireAllCache()
+    Dim types = dal.SalesOrderAssetType_List.Get(order.SalesOrderID).Data.AsEnumerable()
+    Assert.True(types.Count() > 1)
+    Assert.Equal({1}, types.Where(Function(r) r.Field(Of Boolean)("IsSelected")).Select(Function(r) r.Field(Of Integer)("AssetTypeID")))
+    Assert.Contains(Date.Now.ToString("dd/MM/yyyy"), types.Single(Function(r) r.Field(Of Boolean)("IsSelected")).Field(Of String)("LastUpdatedText"))
+
+    Dim fileRef = CInt(Scalar(_db, "INSERT INTO dbo.FileRef (FileName, FileExtension) VALUES ('Delivery note', '.pdf') RETURNING FileRefID"))
+    Assert.True(dal.SalesOrderFile.Save(fileRef, Nothing, order.SalesOrderID).Success)
+    Dim file = dal.SalesOrderFile.Get(order.SalesOrderID).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal("Delivery note.pdf", file.Field(Of String)("FileRefFullName"))
+    Assert.Contains(Date.Now.ToString("dd/MM/yyyy"), file.Field(Of String)("LastUpdatedText"))
+
+    Scalar(_db, "UPDATE dbo.SalesOrder SET SalesOrderTypeID = 1, ClientInvoiceGroupTypeID = 2 WHERE SalesOrderID = @p0", order.SalesOrderID)
+    Dim added = dal.SalesOrder_Add.Get(order.SalesOrderID)
+    Assert.Equal({True, True, False}, {added.GetSingleValue(Of Boolean)(Silos.SalesOrder_Add.Fields.ISINCOMING), added.GetSingleValue(Of Boolean)(Silos.SalesOrder_Add.Fields.ISINVOICEGROUP),
+                                       added.GetSingleValue(Of Boolean)(Silos.SalesOrder_Add.Fields.ISREPATRIATIONTRANSFER)})
   End Sub
 
   ''' <summary>
@@ -337,7 +423,8 @@ Public Class OrdersTests
   End Sub
 
   ''' <summary>Update Service Contracts lists an order's checked-in lines of the asset type, not a destroyed one, with their
-  ''' current contract; Assign Service Contract to gives the contract to those lines and leaves the destroyed one.</summary>
+  ''' current contract; Assign Service Contract to gives the contract to those lines (one with the original contract the
+  ''' Excel import gave it too) and leaves the destroyed one.</summary>
   <Fact>
   Public Sub UpdateServiceContractsListsAndAssignsTheLinesNotDestroyed()
     Dim dal = OpenDataLayer(_db)
@@ -349,6 +436,7 @@ Public Class OrdersTests
       Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=serial, AssetTypeID:=1).Success)
     Next
     Scalar(_db, "UPDATE dbo.SalesOrderLine SET IsDestroyed = true WHERE AssetSerialNo = @p0", serials(2))
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET OriginalServiceContractID = @p1 WHERE AssetSerialNo = @p0", serials(0), contract + 1)
     Dim listed = Function() dal.SalesOrderLine_OriginalServiceContractList.Get(order.ClientID, Nothing, 1, Nothing, Nothing, order.SalesOrderID).Data.AsEnumerable()
     Assert.Equal(serials.Take(2), listed().Select(Function(r) r.Field(Of String)("AssetSerialNo")))
 

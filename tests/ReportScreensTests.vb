@@ -63,6 +63,39 @@ Public Class ReportScreensTests
     Assert.Null(CSVReportHelper.ExportSalesOrderLine_AssetSummary(NewOrder(_db, "Quiet client").ClientID).Information)
   End Sub
 
+  ''' <summary>Consignment Summary report (the order's Disposal Service Summary): its lists count the order's checked-in lines
+  ''' of the service asked per asset type (expected, additional, destruction approved; the triage list the triage line only),
+  ''' the order says more than one asset type came for disposal, and the report's sheet shows the counts.</summary>
+  <Fact>
+  Public Sub ConsignmentSummaryCountsTheOrdersLinesOfTheServicePerAssetType()
+    Dim order = NewOrder(_db, "Summary client " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim contract = Function(serviceType As Integer) CInt(Scalar(_db, "INSERT INTO dbo.ServiceContract (ClientID, AssetTypeID, ServiceTypeID, ServiceContractName, IsActive, IsConfirmed) VALUES (@p0, 1, @p1, 'Summary', true, true) RETURNING ServiceContractID", order.ClientID, serviceType))
+    Dim disposal = contract(1), triage = contract(3)
+    Dim expected = CInt(Scalar(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, ConsignmentClientID) VALUES (@p0, 'SUM-E', @p1) RETURNING SalesOrderLineID", order.SalesOrderID, order.ClientID))
+    For Each line In {("SUM-E", 1, disposal, expected), ("SUM-A", 1, disposal, 0), ("SUM-R", 2, disposal, 0), ("SUM-T", 1, triage, 0)}
+      Dim r = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=line.Item1, AssetTypeID:=line.Item2, ServiceContractID:=line.Item3, SalesOrderLineID:=If(line.Item4 = 0, CType(Nothing, Integer?), line.Item4))
+      Assert.True(r.Success, r.ErrorMessage)
+    Next
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET IsDestructionApproved = true WHERE SalesOrderID = @p0 AND AssetSerialNo = 'SUM-E'", order.SalesOrderID)
+
+    Dim counts = Function(c As Framework.CacheItem) String.Join(", ", c.Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetTypeName") & " " & r.Field(Of Integer)("TotalAssetCount")))
+    Assert.Equal("Gas Meter 1", counts(_dal.SalesOrderLine_ExpectedAsset_ReportList.Get(True, False, order.SalesOrderID)))
+    Assert.Equal("", counts(_dal.SalesOrderLine_ExpectedAsset_ReportList.Get(False, True, order.SalesOrderID)))
+    Assert.Equal("Gas Meter 1, Gas Regulator 1", counts(_dal.SalesOrderLine_AdditionalAsset_ReportList.Get(True, False, order.SalesOrderID)))
+    Assert.Equal("Gas Meter 1", counts(_dal.SalesOrderLine_DestructionApproved_ReportList.Get(True, False, order.SalesOrderID)))
+    Assert.Equal("Gas Meter 1", counts(_dal.SalesOrderLine_TriageAsset_ReportList.Get(order.SalesOrderID)))
+    Dim header = _dal.SalesOrder_Report.Get(order.SalesOrderID)
+    Assert.Equal({True, False}, {header.GetSingleValue(Of Boolean)(Silos.SalesOrder_Report.Fields.HASMULTIPLEDISPOSALASSETTYPE), header.GetSingleValue(Of Boolean)(Silos.SalesOrder_Report.Fields.HASMULTIPLETRIAGEREFURBISHMENTASSETTYPE)})
+    Assert.Equal(Date.Today, header.GetSingleValue(Of Date)(Silos.SalesOrder_Report.Fields.REPORTDATE))
+
+    Dim xlsx = New RalnoRo.Reporting.Helpers.ReportHelper(New GALROREN.Common.Reports.SalesOrder_Summary.Custom.Report(order.SalesOrderID, True)).RenderAsXLSX()
+    Using package As New OfficeOpenXml.ExcelPackage(New MemoryStream(xlsx))
+      Dim cells = package.Workbook.Worksheets(1).Cells.Select(Function(c) c.Text).ToList()
+      Assert.Contains("Gas Regulator", cells)
+      Assert.Contains("2", cells) ' the additional assets' total caption
+    End Using
+  End Sub
+
   ''' <summary>Client Processing Report and Asset Codes &amp; Failures: the steps' results are counted per model (a visual
   ''' pass, a visual critical fail, one asset complete); the critical step is listed with the failure category of its
   ''' code, and the in-stock filter leaves out steps of assets not in a cage.</summary>

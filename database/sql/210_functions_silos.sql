@@ -19,22 +19,6 @@
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/Address
-CREATE TYPE dbo."usp_getaddress_row" AS ("address1" text, "address2" text, "address3" text, "addressid" integer, "county" text, "postcode" text, "postcodeurl" text, "shortaddress" text, "town" text);
-CREATE FUNCTION dbo."usp_getaddress"("addressid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getaddress_row" LANGUAGE sql STABLE AS $$
-    SELECT t."address1",
-           t."address2",
-           t."address3",
-           t."addressid",
-           t."county",
-           t."postcode",
-           t."postcodeurl",
-           t."shortaddress",
-           t."town"
-    FROM dbo."address" t
-    WHERE ($1 IS NULL OR t."addressid" = $1)
-    ORDER BY t."addressid"
-$$;
 
 -- Silos/Address
 CREATE FUNCTION dbo."usp_saveaddress"("address1" text DEFAULT NULL, "address2" text DEFAULT NULL, "address3" text DEFAULT NULL, INOUT "addressid" integer DEFAULT NULL, "county" text DEFAULT NULL, "postcode" text DEFAULT NULL, "town" text DEFAULT NULL)
@@ -57,16 +41,6 @@ BEGIN
 END $$;
 
 -- Silos/Address_BySalesOrderID
-CREATE TYPE dbo."usp_getaddress_bysalesorderid_row" AS ("addressid" integer, "clientid" integer, "salesorderid" integer, "shortaddresstext" text);
-CREATE FUNCTION dbo."usp_getaddress_bysalesorderid"("clientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getaddress_bysalesorderid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addressid",
-           t."clientid",
-           t."salesorderid",
-           t."shortaddresstext"
-    FROM dbo."address" t
-    ORDER BY t."addressid"
-$$;
 
 -- Silos/Address_Copy
 CREATE FUNCTION dbo."usp_processaddress_copy"("addressid" integer DEFAULT NULL)
@@ -2023,37 +1997,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/Contact
-CREATE TYPE dbo."usp_getcontact_row" AS ("addressid" integer, "clientid" integer, "contactid" integer, "contactname" text, "department" text, "emailaddress" text, "faxno" text, "firstname" text, "isactive" boolean, "iskeycontact" boolean, "lastname" text, "mobilephone" text, "notes" text, "officephone" text, "position" text, "shortaddress" text, "titleid" integer, "isweee" boolean, "isrepatassetallownerrecipient" boolean, "isconsignmentsummaryrecipient" boolean, "isforeignassetrecipient" boolean, "isrepatassetsuggestedownerrecipient" boolean, "isinvoicerecipient" boolean, "isstatementapprovalrecipient" boolean);
-CREATE FUNCTION dbo."usp_getcontact"("contactid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getcontact_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addressid",
-           t."clientid",
-           t."contactid",
-           t."contactname",
-           t."department",
-           t."emailaddress",
-           t."faxno",
-           t."firstname",
-           t."isactive",
-           t."iskeycontact",
-           t."lastname",
-           t."mobilephone",
-           t."notes",
-           t."officephone",
-           t."position",
-           t."shortaddress",
-           t."titleid",
-           t."isweee",
-           t."isrepatassetallownerrecipient",
-           t."isconsignmentsummaryrecipient",
-           t."isforeignassetrecipient",
-           t."isrepatassetsuggestedownerrecipient",
-           t."isinvoicerecipient",
-           t."isstatementapprovalrecipient"
-    FROM dbo."contact" t
-    WHERE ($1 IS NULL OR t."contactid" = $1)
-    ORDER BY t."contactid"
-$$;
 
 -- Silos/Contact
 CREATE FUNCTION dbo."usp_savecontact"("addressid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "contactid" integer DEFAULT NULL, "department" text DEFAULT NULL, "emailaddress" text DEFAULT NULL, "faxno" text DEFAULT NULL, "firstname" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "iskeycontact" boolean DEFAULT NULL, "lastname" text DEFAULT NULL, "mobilephone" text DEFAULT NULL, "notes" text DEFAULT NULL, "officephone" text DEFAULT NULL, "position" text DEFAULT NULL, "titleid" integer DEFAULT NULL, "isweee" boolean DEFAULT NULL, "isrepatassetallownerrecipient" boolean DEFAULT NULL, "isconsignmentsummaryrecipient" boolean DEFAULT NULL, "isforeignassetrecipient" boolean DEFAULT NULL, "isrepatassetsuggestedownerrecipient" boolean DEFAULT NULL, "isinvoicerecipient" boolean DEFAULT NULL, "isstatementapprovalrecipient" boolean DEFAULT NULL)
@@ -3167,16 +3110,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ForeignAssetStatus
-CREATE TYPE dbo."usp_getforeignassetstatus_row" AS ("foreignassetstatusid" integer, "foreignassetstatusname" text, "isallconsignment" boolean, "isalloriginator" boolean);
-CREATE FUNCTION dbo."usp_getforeignassetstatus"("isallconsignment" boolean DEFAULT NULL, "isalloriginator" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getforeignassetstatus_row" LANGUAGE sql STABLE AS $$
-    SELECT t."foreignassetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
-           t."isallconsignment",
-           t."isalloriginator"
-    FROM dbo."foreignassetstatus" t
-    ORDER BY t."foreignassetstatusid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ForeignAsset
@@ -3239,17 +3172,6 @@ RETURNS SETOF dbo."usp_gethaulier_bydispatchloadtypeid_row" LANGUAGE sql STABLE 
 $$;
 
 -- Silos/Haulier_BySalesOrderLoadTypeID
-CREATE TYPE dbo."usp_gethaulier_bysalesorderloadtypeid_row" AS ("haulierid" integer, "hauliername" text, "isactive" boolean, "loadtypeid" integer);
-CREATE FUNCTION dbo."usp_gethaulier_bysalesorderloadtypeid"("isactive" boolean DEFAULT NULL, "loadtypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_gethaulier_bysalesorderloadtypeid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."haulierid",
-           t."hauliername",
-           t."isactive",
-           t."loadtypeid"
-    FROM dbo."haulier" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-    ORDER BY t."haulierid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- HaulierType
@@ -4021,65 +3943,8 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/RepatAssetActionFile
-CREATE TYPE dbo."usp_getrepatassetactionfile_row" AS ("filerefid" integer, "repatassetactionfileid" integer, "repatassetactionid" integer, "addedtext" text, "filesubtypename" text, "filereffullname" text);
-CREATE FUNCTION dbo."usp_getrepatassetactionfile"("repatassetactionid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatassetactionfile_row" LANGUAGE sql STABLE AS $$
-    SELECT t."filerefid",
-           t."repatassetactionfileid",
-           t."repatassetactionid",
-           t."addedtext",
-           t."filesubtypename",
-           t."filereffullname"
-    FROM dbo."repatassetactionfile" t
-    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
-    ORDER BY t."repatassetactionfileid"
-$$;
 
 -- Silos/RepatAssetActionFile
-CREATE FUNCTION dbo."usp_saverepatassetactionfile"("filerefid" integer DEFAULT NULL, INOUT "repatassetactionfileid" integer DEFAULT NULL, "repatassetactionid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."repatassetactionfile" AS t ("filerefid", "repatassetactionid") VALUES ($1, $3) RETURNING t."repatassetactionfileid" INTO "usp_saverepatassetactionfile"."repatassetactionfileid";
-    ELSE
-        UPDATE dbo."repatassetactionfile" AS t SET "filerefid" = $1, "repatassetactionid" = $3 WHERE t."repatassetactionfileid" = $2;
-    END IF;
-END $$;
-
--- Silos/RepatAssetActionFile
-CREATE FUNCTION dbo."usp_deleterepatassetactionfile"("repatassetactionfileid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."repatassetactionfile" t WHERE t."repatassetactionfileid" = $1;
-END $$;
-
--- ----------------------------------------------------------------------------------------------------
--- RepatAssetActionImport
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
--- RepatAssetAllOwner
--- ----------------------------------------------------------------------------------------------------
-
--- Silos/RepatAssetAllOwner_RecipientList
-
--- ----------------------------------------------------------------------------------------------------
--- RepatAssetDecision
--- ----------------------------------------------------------------------------------------------------
-
--- Silos/RepatAssetDecision
-CREATE TYPE dbo."usp_getrepatassetdecision_row" AS ("clientid" integer, "istransfer" boolean, "repatassetdecisionid" integer, "repatassetdecisionname" text);
-CREATE FUNCTION dbo."usp_getrepatassetdecision"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatassetdecision_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."istransfer",
-           t."repatassetdecisionid",
-           t."repatassetdecisionname"
-    FROM dbo."repatassetdecision" t
-    ORDER BY t."repatassetdecisionid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAssetStatus
@@ -4205,62 +4070,12 @@ BEGIN
 END $$;
 
 -- Silos/SalesOrder_Add
-CREATE TYPE dbo."usp_getsalesorder_add_row" AS ("clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "collectionaddressid" integer, "consignmentclientid" integer, "consignmentclientname" text, "expectedpalletcount" integer, "ischargeable" boolean, "isincoming" boolean, "isinvoicegroup" boolean, "isnonconforming" boolean, "isrepatriationtransfer" boolean, "locationid" integer, "nonconformancenotes" text, "ordernotes" text, "originatorclientid" integer, "repatriatedfromclientid" integer, "salesorderid" integer, "salesorderloadid" integer, "salesordertypeid" integer, "salesordertypename" text, "transportcost" numeric);
-CREATE FUNCTION dbo."usp_getsalesorder_add"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_add_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoicegroupid",
-           t."clientinvoicegrouptypeid",
-           t."collectionaddressid",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."expectedpalletcount",
-           t."ischargeable",
-           t."isincoming",
-           t."isinvoicegroup",
-           t."isnonconforming",
-           t."isrepatriationtransfer",
-           t."locationid",
-           t."nonconformancenotes",
-           t."ordernotes",
-           t."originatorclientid",
-           t."repatriatedfromclientid",
-           t."salesorderid",
-           t."salesorderloadid",
-           t."salesordertypeid",
-           (SELECT x."salesordertypename" FROM dbo."salesordertype" x WHERE x."salesordertypeid" = t."salesordertypeid"),
-           t."transportcost"
-    FROM dbo."salesorder" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderid"
-$$;
 
 -- Silos/SalesOrder_ConsignmentRecipientList
 
 -- Silos/SalesOrder_OriginatorRecipientList
 
 -- Silos/SalesOrder_Report
-CREATE TYPE dbo."usp_getsalesorder_report_row" AS ("actualdeliverydatetime" timestamp, "consignmentclientname" text, "isnonconforming" boolean, "originatorclientname" text, "salesorderid" integer, "salesorderno" integer, "hasforeignasset" boolean, "salesorderlineforeignassetcount" integer, "hasmissingasset" boolean, "reportdate" date, "hasmultipledisposalassettype" boolean, "hasmultiplerepatriationassettype" boolean, "hasmultipletriagerefurbishmentassettype" boolean, "hasprocessedasset" boolean, "isconsignmentclientinstaller" boolean);
-CREATE FUNCTION dbo."usp_getsalesorder_report"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_report_row" LANGUAGE sql STABLE AS $$
-    SELECT t."actualdeliverydatetime",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isnonconforming",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."salesorderid",
-           t."salesorderno",
-           t."hasforeignasset",
-           t."salesorderlineforeignassetcount",
-           t."hasmissingasset",
-           t."reportdate",
-           t."hasmultipledisposalassettype",
-           t."hasmultiplerepatriationassettype",
-           t."hasmultipletriagerefurbishmentassettype",
-           t."hasprocessedasset",
-           t."isconsignmentclientinstaller"
-    FROM dbo."salesorder" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderid"
-$$;
 
 -- Silos/SalesOrder_SalesOrderLoadID
 CREATE FUNCTION dbo."usp_savesalesorder_salesorderloadid"(INOUT "salesorderid" integer DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL)
@@ -4275,158 +4090,22 @@ BEGIN
 END $$;
 
 -- Silos/SalesOrder_SalesOrderLoadList
-CREATE TYPE dbo."usp_getsalesorder_salesorderloadlist_row" AS ("salesorderloadid" integer, "salesorderid" integer, "salesorderno" integer, "salesorderstatusname" text, "locationname" text, "weighbridgeticketname" text, "unloadedweight" numeric, "scheduleddeliverydate" date, "scheduledcollectiondate" date, "actualdeliverydatetime" timestamp, "consignmentclientname" text, "expectedpalletcount" integer, "ischargeable" boolean, "originatorclientname" text, "isnotdelivered" boolean, "deliverypalletcount" integer, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getsalesorder_salesorderloadlist"("salesorderloadid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_salesorderloadlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."salesorderloadid",
-           t."salesorderid",
-           t."salesorderno",
-           (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."weighbridgeticketname",
-           t."unloadedweight",
-           t."scheduleddeliverydate",
-           t."scheduledcollectiondate",
-           t."actualdeliverydatetime",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."expectedpalletcount",
-           t."ischargeable",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."isnotdelivered",
-           t."deliverypalletcount",
-           t."trafficlightid"
-    FROM dbo."salesorder" t
-    WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
-    ORDER BY t."salesorderid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderAssetType
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderAssetType
-CREATE FUNCTION dbo."usp_processsalesorderassettype"("assettypeid" integer DEFAULT NULL, "salesorderassettypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderassettype" AS t SET "assettypeid" = coalesce($1, t."assettypeid"), "salesorderid" = coalesce($3, t."salesorderid"), "isselected" = coalesce($4, false) WHERE t."salesorderassettypeid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderAssetType', "usp_processsalesorderassettype"."salesorderassettypeid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderAssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($3::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($4::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderAssetType_List
-CREATE TYPE dbo."usp_getsalesorderassettype_list_row" AS ("assettypeid" integer, "assettypename" text, "lastupdatedtext" text, "salesorderassettypeid" integer, "salesorderid" integer, "isselected" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderassettype_list"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderassettype_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."lastupdatedtext",
-           t."salesorderassettypeid",
-           t."salesorderid",
-           t."isselected"
-    FROM dbo."salesorderassettype" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderassettypeid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderFile
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderFile
-CREATE TYPE dbo."usp_getsalesorderfile_row" AS ("filerefid" integer, "lastupdatedtext" text, "salesorderfileid" integer, "salesorderid" integer, "filereffullname" text);
-CREATE FUNCTION dbo."usp_getsalesorderfile"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderfile_row" LANGUAGE sql STABLE AS $$
-    SELECT t."filerefid",
-           t."lastupdatedtext",
-           t."salesorderfileid",
-           t."salesorderid",
-           t."filereffullname"
-    FROM dbo."salesorderfile" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderfileid"
-$$;
 
 -- Silos/SalesOrderFile
-CREATE FUNCTION dbo."usp_savesalesorderfile"("filerefid" integer DEFAULT NULL, INOUT "salesorderfileid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."salesorderfile" AS t ("filerefid", "salesorderid") VALUES ($1, $3) RETURNING t."salesorderfileid" INTO "usp_savesalesorderfile"."salesorderfileid";
-    ELSE
-        UPDATE dbo."salesorderfile" AS t SET "filerefid" = $1, "salesorderid" = $3 WHERE t."salesorderfileid" = $2;
-    END IF;
-END $$;
-
--- Silos/SalesOrderFile
-CREATE FUNCTION dbo."usp_deletesalesorderfile"("salesorderfileid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesorderfile" t WHERE t."salesorderfileid" = $1;
-END $$;
-
--- ----------------------------------------------------------------------------------------------------
--- SalesOrderLine
--- ----------------------------------------------------------------------------------------------------
-
--- Silos/SalesOrderLine
-CREATE TYPE dbo."usp_getsalesorderline_row" AS ("assetserialno" text, "salesorderid" integer, "salesorderlineid" integer, "assetid" integer, "assetstatusname" text, "consignmentclientid" integer, "stockcagestocklocationname" text, "stocklayerstocklocationname" text, "originalassetmodelid" integer, "originalassettypeid" integer, "originalmanufacturerid" integer, "originalmanufactureyear" integer, "clientpalletref" text, "originalservicecontractid" integer, "suggestedownerclientid" integer, "assetmodelname" text, "assettypename" text, "consignmentclientname" text, "dispatchorderid" integer, "dispatchordernotext" text, "hascheckinphoto" boolean, "ownerclientname" text, "servicecontractfullname" text, "stockcagestocklocationid" integer, "trafficlightid" integer, "isassetdispatchorderavailabletoprocess" boolean, "isrepatriation" boolean, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "modelgroupname" text, "returnreasonname" text, "locationid" integer, "parentstocklocationfullname" text, "stocklocationfullname" text, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderline"("salesorderlineid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetserialno",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."assetid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."consignmentclientid",
-           t."stockcagestocklocationname",
-           t."stocklayerstocklocationname",
-           t."originalassetmodelid",
-           t."originalassettypeid",
-           t."originalmanufacturerid",
-           t."originalmanufactureyear",
-           t."clientpalletref",
-           t."originalservicecontractid",
-           t."suggestedownerclientid",
-           t."assetmodelname",
-           t."assettypename",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatchorderid",
-           t."dispatchordernotext",
-           t."hascheckinphoto",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."servicecontractfullname",
-           t."stockcagestocklocationid",
-           t."trafficlightid",
-           t."isassetdispatchorderavailabletoprocess",
-           t."isrepatriation",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."stocklayerstocklocationfullname",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."locationid",
-           t."parentstocklocationfullname",
-           t."stocklocationfullname",
-           t."isgasregulator"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderlineid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_AdditionalAsset_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_additionalasset_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_additionalasset_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_additionalasset_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."isdisposal",
-           t."istriagerefurbishment",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($3 IS NULL OR t."salesorderid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_AssetSerialNoList
 CREATE TYPE dbo."usp_getsalesorderline_assetserialnolist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "hasassetid" integer, "manufacturername" text, "manufactureyear" integer, "originalassetmodelname" text, "originalassettypename" text, "originalmanufacturername" text, "originalmanufactureyear" integer, "ownerclientname" text, "salesorderid" integer, "salesorderno" integer, "salesorderlineid" integer, "originalservicecontractfullname" text, "servicecontractfullname" text, "checkedindate" date, "suggestedownerclientname" text);
@@ -4626,116 +4305,22 @@ BEGIN
 END $$;
 
 -- Silos/SalesOrderLine_Destroyed_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_destroyed_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_destroyed_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_destroyed_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_DestructionApproved_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_destructionapproved_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_destructionapproved_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_destructionapproved_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."isdisposal",
-           t."istriagerefurbishment",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($3 IS NULL OR t."salesorderid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_DispatchApproved_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_dispatchapproved_reportlist_row" AS ("salesorderid" integer, "assettypename" text, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_dispatchapproved_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_dispatchapproved_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."salesorderid",
-           t."assettypename",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_Dispatched_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_dispatched_reportlist_row" AS ("salesorderid" integer, "assettypename" text, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_dispatched_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_dispatched_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."salesorderid",
-           t."assettypename",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ExpectedAsset_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_expectedasset_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_expectedasset_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_expectedasset_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."isdisposal",
-           t."istriagerefurbishment",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($3 IS NULL OR t."salesorderid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_FailedInWarranty_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_failedinwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_failedinwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_failedinwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_FailedNonWarranty_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_failednonwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_failednonwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_failednonwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_FailedOutWarranty_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_failedoutwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_failedoutwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_failedoutwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_FailedUnknownWarranty_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_failedunknownwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_failedunknownwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_failedunknownwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ForeignAssetActionText
 
@@ -4796,99 +4381,16 @@ $$;
 -- Silos/SalesOrderLine_OriginalServiceContractList
 
 -- Silos/SalesOrderLine_ProcessingComplete_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_processingcomplete_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_processingcomplete_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_processingcomplete_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ReceivedAsset_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_receivedasset_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer, "totalrepatriationassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_receivedasset_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_receivedasset_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount",
-           t."totalrepatriationassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_RepatAssetActionList
-CREATE TYPE dbo."usp_getsalesorderline_repatassetactionlist_row" AS ("assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "ownerclientname" text, "repatassetactionid" integer, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "repatassetdecisionname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatassetactionlist"("repatassetactionid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatassetactionlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypename",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."repatassetactionid",
-           t."salesorderlineid",
-           t."salesorderno",
-           t."trafficlightid",
-           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."repatassetdecisionid")
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_RepatAssetActionText
 
 -- Silos/SalesOrderLine_RepatAssetDecisionInProgressList
 
 -- Silos/SalesOrderLine_RepatAssetDecisionReviewList
-CREATE TYPE dbo."usp_getsalesorderline_repatassetdecisionreviewlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "compositerepatassetdecisionbyuid" integer, "compositerepatassetdecisiondate" date, "compositerepatassetdecisionid" integer, "compositerepatassetdecisionname" text, "compositerepatassetdecisiontext" text, "consignmentclientname" text, "hassalesorderid" integer, "iscompositelastrepatassetdecision" boolean, "locationid" integer, "ownerclientid" integer, "ownerclientname" text, "pendingtransfersalesorderid" integer, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "trafficlightid" integer, "transferfromsalesorderno" text, "transfertosalesorderno" text, "shortrepatassetactiontext" text, "locationname" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatassetdecisionreviewlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "compositerepatassetdecisionbyuid" integer DEFAULT NULL, "compositerepatassetdecisiondate" date DEFAULT NULL, "compositerepatassetdecisionid" integer DEFAULT NULL, "iscompositelastrepatassetdecision" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatassetdecisionreviewlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."compositerepatassetdecisionbyuid",
-           t."compositerepatassetdecisiondate",
-           t."compositerepatassetdecisionid",
-           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."compositerepatassetdecisionid"),
-           t."compositerepatassetdecisiontext",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."hassalesorderid",
-           t."iscompositelastrepatassetdecision",
-           t."locationid",
-           t."ownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."pendingtransfersalesorderid",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."salesorderno",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."trafficlightid",
-           t."transferfromsalesorderno",
-           t."transfertosalesorderno",
-           t."shortrepatassetactiontext",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."badgeclientname",
-           t."labelclientname",
-           t."manufacturername"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assetstatusid" = $3)
-      AND ($4 IS NULL OR t."assettypeid" = $4)
-      AND ($9 IS NULL OR t."locationid" = $9)
-      AND ($10 IS NULL OR t."ownerclientid" = $10)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_RepatAssetDispatchDestructionList
 CREATE TYPE dbo."usp_getsalesorderline_repatassetdispatchdestructionlist_row" AS ("approvedfordispatchcount" integer, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "allownersnotificationexpiredcount" boolean, "compositeownerclientid" integer, "compositeownerclientname" text, "isapprovable" boolean, "isdispatchable" boolean, "dispatchrequiredcount" integer, "approvedfordestructioncount" integer);
@@ -4982,28 +4484,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_simplelist_row" LANGUAGE sql STABLE AS 
 $$;
 
 -- Silos/SalesOrderLine_Stored_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_stored_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_stored_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_stored_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_TriageAsset_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_triageasset_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_triageasset_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_triageasset_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_UndoForeignAssetDecision
 CREATE FUNCTION dbo."usp_processsalesorderline_undoforeignassetdecision"("salesorderlineid" integer DEFAULT NULL)
@@ -5093,57 +4575,8 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderLoad_List
-CREATE TYPE dbo."usp_getsalesorderload_list_row" AS ("drivername" text, "filtersalesorderid" integer, "haulierbookingref" text, "haulierid" integer, "hauliername" text, "hauliertypeid" integer, "lastupdatedtext" text, "loadno" integer, "loadtypeid" integer, "loadtypename" text, "salesordercount" integer, "salesorderloadid" integer, "vehiclereg" text, "filterconsignmentclientid" integer, "salesorderloadstatusname" text, "trafficlightid" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "hauliertypename" text, "filtersalesorderloadstatusid" integer, "originatorclientnametext" text);
-CREATE FUNCTION dbo."usp_getsalesorderload_list"("filtersalesorderid" integer DEFAULT NULL, "haulierid" integer DEFAULT NULL, "hauliertypeid" integer DEFAULT NULL, "loadno" integer DEFAULT NULL, "loadtypeid" integer DEFAULT NULL, "filterconsignmentclientid" integer DEFAULT NULL, "filtersalesorderloadstatusid" integer DEFAULT NULL, "scheduleddeliverydatefrom" date DEFAULT NULL, "scheduleddeliverydateto" date DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderload_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."drivername",
-           t."filtersalesorderid",
-           t."haulierbookingref",
-           t."haulierid",
-           (SELECT x."hauliername" FROM dbo."haulier" x WHERE x."haulierid" = t."haulierid"),
-           t."hauliertypeid",
-           t."lastupdatedtext",
-           t."loadno",
-           t."loadtypeid",
-           (SELECT x."loadtypename" FROM dbo."loadtype" x WHERE x."loadtypeid" = t."loadtypeid"),
-           (SELECT count(*)::int FROM dbo."salesorder" x WHERE x."salesorderloadid" = t."salesorderloadid"),
-           t."salesorderloadid",
-           t."vehiclereg",
-           t."filterconsignmentclientid",
-           t."salesorderloadstatusname",
-           t."trafficlightid",
-           t."scheduledcollectiondate",
-           t."scheduleddeliverydate",
-           (SELECT x."hauliertypename" FROM dbo."hauliertype" x WHERE x."hauliertypeid" = t."hauliertypeid"),
-           t."filtersalesorderloadstatusid",
-           t."originatorclientnametext"
-    FROM dbo."salesorderload" t
-    WHERE ($2 IS NULL OR t."haulierid" = $2)
-      AND ($5 IS NULL OR t."loadtypeid" = $5)
-    ORDER BY t."salesorderloadid"
-$$;
 
 -- Silos/SalesOrderLoad_Search
-CREATE TYPE dbo."usp_getsalesorderload_search_row" AS ("haulierbookingref" text, "hauliername" text, "isactive" boolean, "loadno" integer, "loadtypename" text, "salesorderloadid" integer, "vehiclereg" text, "salesordercount" integer, "salesorderloadstatusname" text, "trafficlightid" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "originatorclientnametext" text);
-CREATE FUNCTION dbo."usp_getsalesorderload_search"("dbsearchtext" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderload_search_row" LANGUAGE sql STABLE AS $$
-    SELECT t."haulierbookingref",
-           (SELECT x."hauliername" FROM dbo."haulier" x WHERE x."haulierid" = t."haulierid"),
-           t."isactive",
-           t."loadno",
-           (SELECT x."loadtypename" FROM dbo."loadtype" x WHERE x."loadtypeid" = t."loadtypeid"),
-           t."salesorderloadid",
-           t."vehiclereg",
-           (SELECT count(*)::int FROM dbo."salesorder" x WHERE x."salesorderloadid" = t."salesorderloadid"),
-           t."salesorderloadstatusname",
-           t."trafficlightid",
-           t."scheduledcollectiondate",
-           t."scheduleddeliverydate",
-           t."originatorclientnametext"
-    FROM dbo."salesorderload" t
-    WHERE ($3 IS NULL OR t."salesorderloadid" = $3)
-    ORDER BY t."salesorderloadid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrderLoadStatus
@@ -5265,25 +4698,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderType
-CREATE TYPE dbo."usp_getsalesordertype_row" AS ("salesordertypeid" integer, "salesordertypename" text, "isincoming" boolean, "istransfer" boolean, "isrepatriationtransfer" boolean, "isuseroption" boolean, "assetserialno" text, "assettypename" text, "rowno" integer, "salesorderid" integer, "importtransferorderlineid" integer, "servicecontractname" text);
-CREATE FUNCTION dbo."usp_getsalesordertype"("salesordertypeid" integer DEFAULT NULL, "isuseroption" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesordertype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."salesordertypeid",
-           t."salesordertypename",
-           t."isincoming",
-           t."istransfer",
-           t."isrepatriationtransfer",
-           t."isuseroption",
-           t."assetserialno",
-           t."assettypename",
-           t."rowno",
-           t."salesorderid",
-           t."importtransferorderlineid",
-           t."servicecontractname"
-    FROM dbo."salesordertype" t
-    WHERE ($1 IS NULL OR t."salesordertypeid" = $1)
-    ORDER BY t."salesordertypeid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ServerEdition

@@ -70,13 +70,16 @@ BEGIN
                 (SELECT s.salesorderloadstatusname FROM dbo.salesorderloadstatus s WHERE s.salesorderloadstatusid = 1))
         RETURNING t.salesorderloadid INTO SalesOrderLoadID;
         UPDATE dbo.salesorderload t SET loadnotext = 'CL' || lpad(t.salesorderloadid::text, 6, '0'),
-            loadfullname = 'CL' || lpad(t.salesorderloadid::text, 6, '0')
+            loadfullname = 'CL' || lpad(t.salesorderloadid::text, 6, '0'), loadno = t.salesorderloadid
         WHERE t.salesorderloadid = usp_SaveSalesOrderLoad.SalesOrderLoadID;
     ELSE
         UPDATE dbo.salesorderload t SET drivername = $1, haulierbookingref = $2, haulierid = $3, loadtypeid = $4, notes = $5,
             vehiclereg = $7, scheduledcollectiondate = $8, scheduleddeliverydate = $9
         WHERE t.salesorderloadid = $6;
     END IF;
+    -- who saved it last and when (the Consignment Loads list's Last Updated)
+    UPDATE dbo.salesorderload t SET lastupdatedtext = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    WHERE t.salesorderloadid = usp_SaveSalesOrderLoad.SalesOrderLoadID;
 END $$;
 
 CREATE FUNCTION dbo.usp_ProcessSalesOrder_TriageOriginatorReportSent(SalesOrderID integer DEFAULT NULL)

@@ -247,7 +247,7 @@ BEGIN
         originalmanufacturerid = coalesce($4, l.originalmanufacturerid), originalmanufactureyear = coalesce($5, l.originalmanufactureyear),
         servicecontractfullname = (SELECT s.servicecontractname FROM dbo.servicecontract s WHERE s.servicecontractid = $6)
     WHERE ($8 IS NOT NULL AND l.salesorderlineid = $8)
-       OR ($8 IS NULL AND l.salesorderid = $7 AND ($1 IS NULL OR l.consignmentclientid = $1) AND l.originalservicecontractid IS NULL
+       OR ($8 IS NULL AND l.salesorderid = $7 AND ($1 IS NULL OR l.consignmentclientid = $1)
            AND NOT l.isdestroyed AND l.dispatcheddate IS NULL
            AND ($3 IS NULL OR coalesce(l.originalassettypeid, l.assettypeid) = $3) AND ($2 IS NULL OR coalesce(l.originalassetmodelid, l.assetmodelid) = $2)
            AND ($4 IS NULL OR coalesce(l.originalmanufacturerid, l.manufacturerid) = $4) AND ($5 IS NULL OR coalesce(l.originalmanufactureyear, l.manufactureyear) = $5));

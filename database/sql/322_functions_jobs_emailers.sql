@@ -116,10 +116,12 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatlist_row" LANGUAGE sql STABLE AS $
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            t."returnreasonid",
            (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."handlingunitstocklocationname",
-           t."stocklocationname",
-           t."stocklocationstocklocationname"
-    FROM dbo."salesorderline" t
+           CASE WHEN p.stocklocationtypeid = 7 THEN p.stocklocationname END,
+           dbo.stocklocation_fullname(CASE WHEN c.stocklocationid IS NOT NULL THEN t."stocklayerstocklocationid" END),
+           dbo.stocklocation_fullname(CASE WHEN p.stocklocationtypeid = 7 THEN p.parentstocklocationid ELSE p.stocklocationid END)
+    FROM dbo."salesorderline" t -- in stock: its layer, and where its cage stands (a handling unit, or a place)
+    LEFT JOIN dbo.stocklocation c ON c.stocklocationid = t.stockcagestocklocationid AND t.isinstock
+    LEFT JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
     WHERE t."repatassetstatusid" IS NOT NULL AND ($1 IS NULL OR upper(t."assetserialno") = upper($1))
       AND ($2 IS NULL OR t."assettypeid" = $2)
       AND ($3 IS NULL OR t."compositeownerclientid" = $3)

@@ -1,6 +1,6 @@
 -- Consignment Loads (Silos/SalesOrderLoad): a load's cancelled text is a text (when it was cancelled, 255's
--- usp_ProcessSalesOrderLoad_Cancel), as SalesOrderLoad.Details reads it. 210_functions_silos.sql leaves this
--- procedure to this file.
+-- usp_ProcessSalesOrderLoad_Cancel), as SalesOrderLoad.Details reads it; its originators are its orders'.
+-- 210_functions_silos.sql leaves this procedure to this file.
 DO $$ BEGIN
     IF (SELECT data_type FROM information_schema.columns WHERE table_schema = 'dbo' AND table_name = 'salesorderload'
         AND column_name = 'cancelledtext') = 'boolean' THEN
@@ -8,6 +8,13 @@ DO $$ BEGIN
             ALTER COLUMN cancelledtext TYPE text USING NULL;
     END IF;
 END $$;
+
+-- A load's originators: the originator clients of its orders, by name.
+CREATE FUNCTION dbo.SalesOrderLoad_OriginatorNames(SalesOrderLoadID integer)
+RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT string_agg(DISTINCT c.clientname, ', ') FROM dbo.salesorder o JOIN dbo.client c ON c.clientid = o.originatorclientid
+    WHERE o.salesorderloadid = $1
+$$;
 
 CREATE TYPE dbo."usp_getsalesorderload_row" AS ("drivername" text, "haulierbookingref" text, "haulierid" integer, "loadtypeid" integer, "notes" text, "salesorderloadid" integer, "vehiclereg" text, "salesordercount" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "salesorderloadstatusname" text, "trafficlightid" integer, "iscancelled" boolean, "iscomplete" boolean, "isdelivered" boolean, "addedtext" text, "cancelledtext" text, "loadfullname" text, "isdeliveredpartial" boolean, "originatorclientnametext" text, "loadnotext" text);
 CREATE FUNCTION dbo."usp_getsalesorderload"("salesorderloadid" integer DEFAULT NULL)
@@ -31,7 +38,7 @@ RETURNS SETOF dbo."usp_getsalesorderload_row" LANGUAGE sql STABLE AS $$
            t."cancelledtext",
            t."loadfullname",
            t."isdeliveredpartial",
-           t."originatorclientnametext",
+           dbo.SalesOrderLoad_OriginatorNames(t."salesorderloadid"),
            t."loadnotext"
     FROM dbo."salesorderload" t
     WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
