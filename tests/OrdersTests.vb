@@ -446,6 +446,25 @@ Public Class OrdersTests
     Assert.Equal(DBNull.Value, Scalar(_db, "SELECT ServiceContractID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serials(2)))
   End Sub
 
+  ''' <summary>Service Contract Transfer: the lines offered are the client's in stock on the current order and contract asked,
+  ''' not one already pending a transfer when so filtered, each with where it stands.</summary>
+  <Fact>
+  Public Sub ServiceContractTransferOffersTheClientsLinesInStockOfTheCurrentOrder()
+    Dim dal = OpenDataLayer(_db)
+    Dim a = NewOrder(_db, "Transfer client " & Guid.NewGuid().ToString("N"))
+    Dim b = CInt(Scalar(_db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo) VALUES (@p0, @p0) RETURNING SalesOrderID", a.ClientID))
+    Dim cage = NewCage(_db)
+    CheckIn(dal, a.SalesOrderID, cage, "SCT1-" & a.SalesOrderID, "SCT2-" & a.SalesOrderID)
+    CheckIn(dal, b, cage, "SCT3-" & a.SalesOrderID)
+    Assert.True(dal.SalesOrder_CalcTotals.Execute(a.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET PendingTransferSalesOrderID = @p1 WHERE AssetSerialNo = @p0", "SCT2-" & a.SalesOrderID, b)
+    Dim offered = Function(current As Integer?, notPending As Boolean) dal.SalesOrderLine_ServiceContractTransferList.Get(ConsignmentClientID:=a.ClientID, CurrentSalesOrderID:=current, IsNotPendingTransfer:=notPending).Data.AsEnumerable()
+    Assert.Equal(3, offered(Nothing, False).Count())
+    Assert.Equal({"SCT1-" & a.SalesOrderID}, offered(a.SalesOrderID, True).Select(Function(r) r.Field(Of String)("AssetSerialNo")))
+    Dim pending = offered(a.SalesOrderID, False).Single(Function(r) r.Field(Of Boolean)("IsPendingTransfer"))
+    Assert.Equal({CStr(Scalar(_db, "SELECT SalesOrderNo FROM dbo.SalesOrder WHERE SalesOrderID = @p0", b)), cage, cage & " - L1"}, {pending.Field(Of String)("PendingTransferSalesOrderNo"), pending.Field(Of String)("StockCageStockLocationName"), pending.Field(Of String)("StockLayerStockLocationFullName")})
+  End Sub
+
   ''' <summary>Client.Details shows the client's main address (Address.Editor) and its key contact (Contact.Editor).</summary>
   <Fact>
   Public Sub ClientShowsItsMainAddressAndKeyContact()

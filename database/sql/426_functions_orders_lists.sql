@@ -437,3 +437,54 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatassetdecisionreviewlist_row" LANGU
       AND ($9 IS NULL OR t.locationid = $9) AND ($10 IS NULL OR t.ownerclientid = $10)
     ORDER BY t.salesorderlineid
 $$;
+
+-- Silos/SalesOrderLine_RepatAssetDispatchDestructionList (Repat Assets (Dispatch and Destruction)): the repat lines
+-- whose industry list notification expired (repat status 6), approved for destruction (9) or dispatch (10) or whose
+-- owner wants them dispatched (11), counted per owner, consignment client and asset type; the expired ones can be
+-- approved for destruction, those to dispatch have a dispatch order to view.
+CREATE TYPE dbo."usp_getsalesorderline_repatassetdispatchdestructionlist_row" AS ("approvedfordispatchcount" integer, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "allownersnotificationexpiredcount" integer, "compositeownerclientid" integer, "compositeownerclientname" text, "isapprovable" boolean, "isdispatchable" boolean, "dispatchrequiredcount" integer, "approvedfordestructioncount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatassetdispatchdestructionlist"("compositeownerclientid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatassetdispatchdestructionlist_row" LANGUAGE sql STABLE AS $$
+    SELECT g.dispatch, g.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = g.assettypeid),
+           g.consignmentclientid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = g.consignmentclientid), g.expired,
+           g.compositeownerclientid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = g.compositeownerclientid),
+           g.expired > 0, g.required + g.dispatch > 0, g.required, g.destruction
+    FROM (SELECT l.compositeownerclientid, l.consignmentclientid, l.assettypeid,
+                 count(*) FILTER (WHERE l.repatassetstatusid = 6)::int AS expired,
+                 count(*) FILTER (WHERE l.repatassetstatusid = 9)::int AS destruction,
+                 count(*) FILTER (WHERE l.repatassetstatusid = 10)::int AS dispatch,
+                 count(*) FILTER (WHERE l.repatassetstatusid = 11)::int AS required
+          FROM dbo.salesorderline l
+          WHERE l.repatassetstatusid IN (6, 9, 10, 11) AND ($1 IS NULL OR l.compositeownerclientid = $1)
+          GROUP BY 1, 2, 3) g
+    ORDER BY 8, 5, 3
+$$;
+
+-- Silos/SalesOrderLine_ServiceContractTransferList (a Service Contract Transfer order's lines to add): the client's
+-- lines in stock by the screen's filters, as Add All takes them (256's SalesOrderLine_InStockByFilters: the current
+-- order and contract are the line's own), IsNotPendingTransfer leaving out those already pending a transfer; each with
+-- its current contract, its pending transfer order and where it stands.
+CREATE TYPE dbo."usp_getsalesorderline_servicecontracttransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_servicecontracttransferlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isnotpendingtransfer" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_servicecontracttransferlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t.assetid, (SELECT x.assetmatchtypename FROM dbo.assetmatchtype x WHERE x.assetmatchtypeid = t.assetmatchtypeid),
+           t.assetmodelid, (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.assetmodelid), t.assetserialno,
+           (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = t.assetstatusid),
+           t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.badgeclientid), t.consignmentclientid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid), t.salesorderid, t.servicecontractid,
+           (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid), $7,
+           t.pendingtransfersalesorderid IS NULL, t.pendingtransfersalesorderid IS NOT NULL, false,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.labelclientid), t.locationid, t.manufacturerid,
+           (SELECT x.manufacturername FROM dbo.manufacturer x WHERE x.manufacturerid = t.manufacturerid),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid), t.pendingtransfersalesorderid,
+           (SELECT o.salesorderno::text FROM dbo.salesorder o WHERE o.salesorderid = t.pendingtransfersalesorderid),
+           t.salesorderid, t.salesorderlineid, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid),
+           dbo.stocklocation_fullname(t.stockcagestocklocationid), t.trafficlightid, t.criticalfailurecategoryid,
+           (SELECT x.failurecategoryname FROM dbo.failurecategory x WHERE x.failurecategoryid = t.criticalfailurecategoryid),
+           dbo.stocklocation_fullname(t.stocklayerstocklocationid)
+    FROM dbo.salesorderline t
+    WHERE t.salesorderlineid = ANY (dbo.SalesOrderLine_InStockByFilters($1, $2, $3, $5, $6, $7, $9, $10, $12, NULL, $4, $13))
+      AND (NOT coalesce($8, false) OR t.pendingtransfersalesorderid IS NULL)
+    ORDER BY t.salesorderlineid
+$$;
