@@ -208,6 +208,8 @@ Public Class ForeignAssetTests
     Assert.Equal({1, 0, 0}, {approved.Field(Of Integer)("APPROVEDFORDESTRUCTIONCOUNT"), approved.Field(Of Integer)("DISPATCHREQUIREDCOUNT"), approved.Field(Of Integer)("ALLOWNERSNOTIFICATIONEXPIREDCOUNT")})
     Assert.Equal({False, False}, {approved.Field(Of Boolean)("ISAPPROVABLE"), approved.Field(Of Boolean)("ISDISPATCHABLE")})
     Assert.Empty(dal.SalesOrderLine_RepatAssetDispatchDestructionList.Get(client).Data.Rows.Cast(Of DataRow)())
+    dal.ExpireAllCache()
+    Assert.True(dal.SalesOrderLine_RepatSummaryList.Get(owner, False, False).Data.Rows(0).Field(Of Boolean)("HASDISPATCHANDDESTRUCTION"))
 
     ' The undo import's rows as ExcelImport_UndoRepatAssetAction bulk-copies them; Confirm commits them.
     RunSql(_db, "INSERT INTO dbo.UndoRepatAssetActionImport (""RowNo"", ""AssetSerialNo"", ""OwnerClientID"") VALUES (1, @p0, @p1)", serial, owner)

@@ -36,7 +36,7 @@ CREATE FUNCTION dbo.usp_GetSalesOrderLine_RepatSummaryList(CompositeOwnerClientI
         HasSuggestedOwnerEmailNotSent boolean DEFAULT NULL, HasActiveRepatAssetSuggestedOwnerRecipient boolean DEFAULT NULL)
 RETURNS SETOF dbo.usp_getsalesorderline_repatsummarylist_row LANGUAGE sql STABLE AS $$
     SELECT s.n4, s.n5, s.n6, s.n9, s.n10, s.clientid, coalesce(s.clientname, 'Industry List'), s.n7 > 0, s.n8 > 0, s.n1 > 0, s.n7, s.n8,
-           NULL::integer, s.total, s.n1, s.n2, s.n3, s.clientid IS NOT NULL, s.n9 > 0 AND s.n10 > 0, s.n11, (s.n2 + s.n5) > 0 AND s.n8 = 0,
+           NULL::integer, s.total, s.n1, s.n2, s.n3, s.clientid IS NOT NULL, s.n6 + s.n9 + s.n10 + s.n11 > 0, s.n11, (s.n2 + s.n5) > 0 AND s.n8 = 0,
            NOT s.recipient, s.recipient, s.undoimport, s.clientid IS NOT NULL AND NOT s.undoimport
     FROM (SELECT l.CompositeOwnerClientID AS clientid, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = l.CompositeOwnerClientID) AS clientname,
                  count(*)::int AS total,
