@@ -62,8 +62,8 @@ Public Class OrdersTests
     _db = db
   End Sub
 
-  ''' <summary>Client Details' Contacts grid names a contact saved by Contact.Editor by its first and last name; the editor
-  ''' reads that name and its address's short text (Address.Editor's too).</summary>
+  ''' <summary>Client Details' Contacts grid names a contact saved by Contact.Editor by its first and last name, with its
+  ''' address's short text; the editor reads that name and short text (Address.Editor its address's too).</summary>
   <Fact>
   Public Sub ContactSavedByItsEditorIsListedByName()
     Dim dal = OpenDataLayer(_db)
@@ -72,7 +72,7 @@ Public Class OrdersTests
     Dim saved = dal.Contact.Save(address, clientId, Nothing, Nothing, "ann@example.com", Nothing, "Ann", True, True, "Smith", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, False, False, False)
     Assert.True(saved.Success, saved.ErrorMessage)
     Dim row = dal.Contact_List.Get(clientId, False).Data.Rows.Cast(Of DataRow)().Single()
-    Assert.Equal("Ann Smith", row.Field(Of String)(GALROREN.Common.DAL.Silos.Contact_List.Fields.CONTACTNAME))
+    Assert.Equal({"Ann Smith", "9 Mill Lane, Coventry, CV1 2AB"}, {row.Field(Of String)(GALROREN.Common.DAL.Silos.Contact_List.Fields.CONTACTNAME), row.Field(Of String)(GALROREN.Common.DAL.Silos.Contact_List.Fields.SHORTADDRESS)})
     Dim contact = dal.Contact.Get(CInt(saved.ReturnValue))
     Assert.Equal({"Ann Smith", "9 Mill Lane, Coventry, CV1 2AB", "9 Mill Lane, Coventry, CV1 2AB"},
                  {contact.GetSingleValue(Of String)(Silos.Contact.Fields.CONTACTNAME), contact.GetSingleValue(Of String)(Silos.Contact.Fields.SHORTADDRESS),

@@ -206,7 +206,7 @@ RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/Contact_List (Client Details' Contacts grid): a contact saved with no name of its own is named by its first and
--- last name.
+-- last name; its short address is its address's first line, town and postcode.
 CREATE TYPE dbo."usp_getcontact_list_row" AS ("addressid" integer, "clientid" integer, "contactid" integer, "department" text, "emailaddress" text, "faxno" text, "firstname" text, "isactive" boolean, "iskeycontact" boolean, "lastname" text, "mobilephone" text, "notes" text, "officephone" text, "position" text, "shortaddress" text, "titleid" integer, "contactname" text, "shortnotes" text, "isweee" boolean, "isrepatassetallownerrecipient" boolean, "isconsignmentsummaryrecipient" boolean, "isforeignassetrecipient" boolean, "isrepatassetsuggestedownerrecipient" boolean, "isinvoicerecipient" boolean, "isstatementapprovalrecipient" boolean);
 CREATE FUNCTION dbo."usp_getcontact_list"("clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
 RETURNS SETOF dbo."usp_getcontact_list_row" LANGUAGE sql STABLE AS $$
@@ -224,7 +224,8 @@ RETURNS SETOF dbo."usp_getcontact_list_row" LANGUAGE sql STABLE AS $$
            t."notes",
            t."officephone",
            t."position",
-           t."shortaddress",
+           (SELECT concat_ws(', ', nullif(btrim(a.address1), ''), nullif(btrim(a.town), ''), nullif(btrim(a.postcode), ''))
+            FROM dbo.address a WHERE a.addressid = t."addressid"),
            t."titleid",
            coalesce(t."contactname", nullif(concat_ws(' ', t."firstname", t."lastname"), '')),
            t."shortnotes",
