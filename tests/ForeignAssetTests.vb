@@ -162,7 +162,8 @@ Public Class ForeignAssetTests
   ''' finds; it is no pending foreign asset, and the owner's Repat Asset Breakdown has it, where it stands (the cage's
   ''' place and layer), not the consignor's plain line. The owner's committed action file puts it in Repat Assets (Decision), offered the owner's contract, and
   ''' Apply All of Destruction Approved approves it for destruction, as Repat Decision Review (the user's last decisions,
-  ''' by decision), the action's lines and Repat Assets (Dispatch and Destruction) show; the owner's undo import takes that back.
+  ''' by decision), the action's lines (and its file, with when it was added) and Repat Assets (Dispatch and Destruction)
+  ''' show; the owner's undo import takes that back.
   ''' </summary>
   <Fact>
   Public Sub RepatriationLineAwaitsItsSuggestedOwnerUntilTheOwnersDecision()
@@ -204,6 +205,11 @@ Public Class ForeignAssetTests
     Assert.Equal({1, 1, 0}, {reviewed(Nothing, True), reviewed(CInt(Constants.Enums.RepatAssetDecision.DestructionApproved), False), reviewed(CInt(Constants.Enums.RepatAssetDecision.DispatchRequired), False)})
     Assert.Equal(serial, dal.SalesOrderLine_RepatAssetActionList.Get(CInt(action.ReturnValue)).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
     Assert.Empty(dal.SalesOrderLine_RepatAssetActionList.Get(CInt(action.ReturnValue) + 1000).Data.Rows.Cast(Of DataRow)())
+    Dim fileRef = CInt(RunSql(_db, "INSERT INTO dbo.FileRef (FileName, FileExtension) VALUES ('Claim', '.pdf') RETURNING FileRefID"))
+    Assert.True(dal.RepatAssetActionFile.Save(fileRef, Nothing, CInt(action.ReturnValue)).Success)
+    Dim file = dal.RepatAssetActionFile.Get(CInt(action.ReturnValue)).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal("Claim.pdf", file.Field(Of String)("FILEREFFULLNAME"))
+    Assert.Contains(Date.Now.ToString("dd/MM/yyyy"), file.Field(Of String)("ADDEDTEXT"))
     Dim approved = dal.SalesOrderLine_RepatAssetDispatchDestructionList.Get(owner).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal({1, 0, 0}, {approved.Field(Of Integer)("APPROVEDFORDESTRUCTIONCOUNT"), approved.Field(Of Integer)("DISPATCHREQUIREDCOUNT"), approved.Field(Of Integer)("ALLOWNERSNOTIFICATIONEXPIREDCOUNT")})
     Assert.Equal({False, False}, {approved.Field(Of Boolean)("ISAPPROVABLE"), approved.Field(Of Boolean)("ISDISPATCHABLE")})
