@@ -205,7 +205,7 @@ Public Class ForeignAssetTests
     Assert.Equal({1, 1, 0}, {reviewed(Nothing, True), reviewed(CInt(Constants.Enums.RepatAssetDecision.DestructionApproved), False), reviewed(CInt(Constants.Enums.RepatAssetDecision.DispatchRequired), False)})
     Assert.Equal(serial, dal.SalesOrderLine_RepatAssetActionList.Get(CInt(action.ReturnValue)).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
     Assert.Empty(dal.SalesOrderLine_RepatAssetActionList.Get(CInt(action.ReturnValue) + 1000).Data.Rows.Cast(Of DataRow)())
-    Dim fileRef = CInt(RunSql(_db, "INSERT INTO dbo.FileRef (FileName, FileExtension) VALUES ('Claim', '.pdf') RETURNING FileRefID"))
+    Dim fileRef = CInt(dal.FileRef.Save("0", ".pdf", "Claim", Nothing, Constants.Enums.FileSubType.RepatAssetAction, Nothing, 0D, Nothing).ReturnValue)
     Assert.True(dal.RepatAssetActionFile.Save(fileRef, Nothing, CInt(action.ReturnValue)).Success)
     Dim file = dal.RepatAssetActionFile.Get(CInt(action.ReturnValue)).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal("Claim.pdf", file.Field(Of String)("FILEREFFULLNAME"))

@@ -249,7 +249,7 @@ Public Class OrdersTests
     Assert.Equal({1}, types.Where(Function(r) r.Field(Of Boolean)("IsSelected")).Select(Function(r) r.Field(Of Integer)("AssetTypeID")))
     Assert.Contains(Date.Now.ToString("dd/MM/yyyy"), types.Single(Function(r) r.Field(Of Boolean)("IsSelected")).Field(Of String)("LastUpdatedText"))
 
-    Dim fileRef = CInt(Scalar(_db, "INSERT INTO dbo.FileRef (FileName, FileExtension) VALUES ('Delivery note', '.pdf') RETURNING FileRefID"))
+    Dim fileRef = CInt(dal.FileRef.Save("0", ".pdf", "Delivery note", Nothing, Constants.Enums.FileSubType.SalesOrderFile, Nothing, 0D, Nothing).ReturnValue)
     Assert.True(dal.SalesOrderFile.Save(fileRef, Nothing, order.SalesOrderID).Success)
     Dim file = dal.SalesOrderFile.Get(order.SalesOrderID).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal("Delivery note.pdf", file.Field(Of String)("FileRefFullName"))
