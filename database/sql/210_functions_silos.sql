@@ -19,22 +19,6 @@
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/Address
-CREATE TYPE dbo."usp_getaddress_row" AS ("address1" text, "address2" text, "address3" text, "addressid" integer, "county" text, "postcode" text, "postcodeurl" text, "shortaddress" text, "town" text);
-CREATE FUNCTION dbo."usp_getaddress"("addressid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getaddress_row" LANGUAGE sql STABLE AS $$
-    SELECT t."address1",
-           t."address2",
-           t."address3",
-           t."addressid",
-           t."county",
-           t."postcode",
-           t."postcodeurl",
-           t."shortaddress",
-           t."town"
-    FROM dbo."address" t
-    WHERE ($1 IS NULL OR t."addressid" = $1)
-    ORDER BY t."addressid"
-$$;
 
 -- Silos/Address
 CREATE FUNCTION dbo."usp_saveaddress"("address1" text DEFAULT NULL, "address2" text DEFAULT NULL, "address3" text DEFAULT NULL, INOUT "addressid" integer DEFAULT NULL, "county" text DEFAULT NULL, "postcode" text DEFAULT NULL, "town" text DEFAULT NULL)
@@ -57,16 +41,6 @@ BEGIN
 END $$;
 
 -- Silos/Address_BySalesOrderID
-CREATE TYPE dbo."usp_getaddress_bysalesorderid_row" AS ("addressid" integer, "clientid" integer, "salesorderid" integer, "shortaddresstext" text);
-CREATE FUNCTION dbo."usp_getaddress_bysalesorderid"("clientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getaddress_bysalesorderid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addressid",
-           t."clientid",
-           t."salesorderid",
-           t."shortaddresstext"
-    FROM dbo."address" t
-    ORDER BY t."addressid"
-$$;
 
 -- Silos/Address_Copy
 CREATE FUNCTION dbo."usp_processaddress_copy"("addressid" integer DEFAULT NULL)
@@ -1761,37 +1735,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/Contact
-CREATE TYPE dbo."usp_getcontact_row" AS ("addressid" integer, "clientid" integer, "contactid" integer, "contactname" text, "department" text, "emailaddress" text, "faxno" text, "firstname" text, "isactive" boolean, "iskeycontact" boolean, "lastname" text, "mobilephone" text, "notes" text, "officephone" text, "position" text, "shortaddress" text, "titleid" integer, "isweee" boolean, "isrepatassetallownerrecipient" boolean, "isconsignmentsummaryrecipient" boolean, "isforeignassetrecipient" boolean, "isrepatassetsuggestedownerrecipient" boolean, "isinvoicerecipient" boolean, "isstatementapprovalrecipient" boolean);
-CREATE FUNCTION dbo."usp_getcontact"("contactid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getcontact_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addressid",
-           t."clientid",
-           t."contactid",
-           t."contactname",
-           t."department",
-           t."emailaddress",
-           t."faxno",
-           t."firstname",
-           t."isactive",
-           t."iskeycontact",
-           t."lastname",
-           t."mobilephone",
-           t."notes",
-           t."officephone",
-           t."position",
-           t."shortaddress",
-           t."titleid",
-           t."isweee",
-           t."isrepatassetallownerrecipient",
-           t."isconsignmentsummaryrecipient",
-           t."isforeignassetrecipient",
-           t."isrepatassetsuggestedownerrecipient",
-           t."isinvoicerecipient",
-           t."isstatementapprovalrecipient"
-    FROM dbo."contact" t
-    WHERE ($1 IS NULL OR t."contactid" = $1)
-    ORDER BY t."contactid"
-$$;
 
 -- Silos/Contact
 CREATE FUNCTION dbo."usp_savecontact"("addressid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "contactid" integer DEFAULT NULL, "department" text DEFAULT NULL, "emailaddress" text DEFAULT NULL, "faxno" text DEFAULT NULL, "firstname" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "iskeycontact" boolean DEFAULT NULL, "lastname" text DEFAULT NULL, "mobilephone" text DEFAULT NULL, "notes" text DEFAULT NULL, "officephone" text DEFAULT NULL, "position" text DEFAULT NULL, "titleid" integer DEFAULT NULL, "isweee" boolean DEFAULT NULL, "isrepatassetallownerrecipient" boolean DEFAULT NULL, "isconsignmentsummaryrecipient" boolean DEFAULT NULL, "isforeignassetrecipient" boolean DEFAULT NULL, "isrepatassetsuggestedownerrecipient" boolean DEFAULT NULL, "isinvoicerecipient" boolean DEFAULT NULL, "isstatementapprovalrecipient" boolean DEFAULT NULL)
@@ -2871,16 +2814,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ForeignAssetStatus
-CREATE TYPE dbo."usp_getforeignassetstatus_row" AS ("foreignassetstatusid" integer, "foreignassetstatusname" text, "isallconsignment" boolean, "isalloriginator" boolean);
-CREATE FUNCTION dbo."usp_getforeignassetstatus"("isallconsignment" boolean DEFAULT NULL, "isalloriginator" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getforeignassetstatus_row" LANGUAGE sql STABLE AS $$
-    SELECT t."foreignassetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."foreignassetstatusid"),
-           t."isallconsignment",
-           t."isalloriginator"
-    FROM dbo."foreignassetstatus" t
-    ORDER BY t."foreignassetstatusid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ForeignAsset
@@ -2916,17 +2849,6 @@ RETURNS SETOF dbo."usp_gethaulier_bydispatchloadtypeid_row" LANGUAGE sql STABLE 
 $$;
 
 -- Silos/Haulier_BySalesOrderLoadTypeID
-CREATE TYPE dbo."usp_gethaulier_bysalesorderloadtypeid_row" AS ("haulierid" integer, "hauliername" text, "isactive" boolean, "loadtypeid" integer);
-CREATE FUNCTION dbo."usp_gethaulier_bysalesorderloadtypeid"("isactive" boolean DEFAULT NULL, "loadtypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_gethaulier_bysalesorderloadtypeid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."haulierid",
-           t."hauliername",
-           t."isactive",
-           t."loadtypeid"
-    FROM dbo."haulier" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-    ORDER BY t."haulierid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- HaulierType
@@ -3486,79 +3408,12 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/RepatAssetActionFile
-CREATE TYPE dbo."usp_getrepatassetactionfile_row" AS ("filerefid" integer, "repatassetactionfileid" integer, "repatassetactionid" integer, "addedtext" text, "filesubtypename" text, "filereffullname" text);
-CREATE FUNCTION dbo."usp_getrepatassetactionfile"("repatassetactionid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatassetactionfile_row" LANGUAGE sql STABLE AS $$
-    SELECT t."filerefid",
-           t."repatassetactionfileid",
-           t."repatassetactionid",
-           t."addedtext",
-           t."filesubtypename",
-           t."filereffullname"
-    FROM dbo."repatassetactionfile" t
-    WHERE ($1 IS NULL OR t."repatassetactionid" = $1)
-    ORDER BY t."repatassetactionfileid"
-$$;
 
 -- Silos/RepatAssetActionFile
-CREATE FUNCTION dbo."usp_saverepatassetactionfile"("filerefid" integer DEFAULT NULL, INOUT "repatassetactionfileid" integer DEFAULT NULL, "repatassetactionid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."repatassetactionfile" AS t ("filerefid", "repatassetactionid") VALUES ($1, $3) RETURNING t."repatassetactionfileid" INTO "usp_saverepatassetactionfile"."repatassetactionfileid";
-    ELSE
-        UPDATE dbo."repatassetactionfile" AS t SET "filerefid" = $1, "repatassetactionid" = $3 WHERE t."repatassetactionfileid" = $2;
-    END IF;
-END $$;
-
--- Silos/RepatAssetActionFile
-CREATE FUNCTION dbo."usp_deleterepatassetactionfile"("repatassetactionfileid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."repatassetactionfile" t WHERE t."repatassetactionfileid" = $1;
-END $$;
-
--- ----------------------------------------------------------------------------------------------------
--- RepatAssetActionImport
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
--- RepatAssetAllOwner
--- ----------------------------------------------------------------------------------------------------
-
--- Silos/RepatAssetAllOwner_RecipientList
-
--- ----------------------------------------------------------------------------------------------------
--- RepatAssetDecision
--- ----------------------------------------------------------------------------------------------------
-
--- Silos/RepatAssetDecision
-CREATE TYPE dbo."usp_getrepatassetdecision_row" AS ("clientid" integer, "istransfer" boolean, "repatassetdecisionid" integer, "repatassetdecisionname" text);
-CREATE FUNCTION dbo."usp_getrepatassetdecision"("clientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getrepatassetdecision_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."istransfer",
-           t."repatassetdecisionid",
-           t."repatassetdecisionname"
-    FROM dbo."repatassetdecision" t
-    ORDER BY t."repatassetdecisionid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAssetStatus
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/RepatAssetStatus
-CREATE TYPE dbo."usp_getrepatassetstatus_row" AS ("repatassetstatusid" integer, "repatassetstatusname" text);
-CREATE FUNCTION dbo."usp_getrepatassetstatus"()
-RETURNS SETOF dbo."usp_getrepatassetstatus_row" LANGUAGE sql STABLE AS $$
-    SELECT t."repatassetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."repatassetstatusid")
-    FROM dbo."repatassetstatus" t
-    ORDER BY t."repatassetstatusid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- RepatAsset
@@ -3572,6 +3427,28 @@ $$;
 -- ReportType
 -- ----------------------------------------------------------------------------------------------------
 
+-- Silos/RepatAssetStatus
+CREATE TYPE dbo."usp_getrepatassetstatus_row" AS ("repatassetstatusid" integer, "repatassetstatusname" text);
+CREATE FUNCTION dbo."usp_getrepatassetstatus"()
+RETURNS SETOF dbo."usp_getrepatassetstatus_row" LANGUAGE sql STABLE AS $$
+    SELECT t."repatassetstatusid",
+           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."repatassetstatusid")
+    FROM dbo."repatassetstatus" t
+    ORDER BY t."repatassetstatusid"
+$$;
+
+-- ----------------------------------------------------------------------------------------------------
+-- ReturnReason
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- RevokeAndGrant
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- RowSecurity
+-- ----------------------------------------------------------------------------------------------------
+
 -- Silos/ReportType
 CREATE TYPE dbo."usp_getreporttype_row" AS ("reporttypeid" integer, "reporttypename" text);
 CREATE FUNCTION dbo."usp_getreporttype"()
@@ -3583,7 +3460,7 @@ RETURNS SETOF dbo."usp_getreporttype_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- ReturnReason
+-- SIMIMEI
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ReturnReason
@@ -3595,18 +3472,6 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- RevokeAndGrant
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
--- RowSecurity
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
--- SIMIMEI
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
 -- SQLRoleMember
 -- ----------------------------------------------------------------------------------------------------
 
@@ -3616,6 +3481,18 @@ END $$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- SalesOrder
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderAssetType
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderFile
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- SalesOrderLineFile
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrder
@@ -3631,62 +3508,12 @@ BEGIN
 END $$;
 
 -- Silos/SalesOrder_Add
-CREATE TYPE dbo."usp_getsalesorder_add_row" AS ("clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "collectionaddressid" integer, "consignmentclientid" integer, "consignmentclientname" text, "expectedpalletcount" integer, "ischargeable" boolean, "isincoming" boolean, "isinvoicegroup" boolean, "isnonconforming" boolean, "isrepatriationtransfer" boolean, "locationid" integer, "nonconformancenotes" text, "ordernotes" text, "originatorclientid" integer, "repatriatedfromclientid" integer, "salesorderid" integer, "salesorderloadid" integer, "salesordertypeid" integer, "salesordertypename" text, "transportcost" numeric);
-CREATE FUNCTION dbo."usp_getsalesorder_add"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_add_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoicegroupid",
-           t."clientinvoicegrouptypeid",
-           t."collectionaddressid",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."expectedpalletcount",
-           t."ischargeable",
-           t."isincoming",
-           t."isinvoicegroup",
-           t."isnonconforming",
-           t."isrepatriationtransfer",
-           t."locationid",
-           t."nonconformancenotes",
-           t."ordernotes",
-           t."originatorclientid",
-           t."repatriatedfromclientid",
-           t."salesorderid",
-           t."salesorderloadid",
-           t."salesordertypeid",
-           (SELECT x."salesordertypename" FROM dbo."salesordertype" x WHERE x."salesordertypeid" = t."salesordertypeid"),
-           t."transportcost"
-    FROM dbo."salesorder" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderid"
-$$;
 
 -- Silos/SalesOrder_ConsignmentRecipientList
 
 -- Silos/SalesOrder_OriginatorRecipientList
 
 -- Silos/SalesOrder_Report
-CREATE TYPE dbo."usp_getsalesorder_report_row" AS ("actualdeliverydatetime" timestamp, "consignmentclientname" text, "isnonconforming" boolean, "originatorclientname" text, "salesorderid" integer, "salesorderno" integer, "hasforeignasset" boolean, "salesorderlineforeignassetcount" integer, "hasmissingasset" boolean, "reportdate" date, "hasmultipledisposalassettype" boolean, "hasmultiplerepatriationassettype" boolean, "hasmultipletriagerefurbishmentassettype" boolean, "hasprocessedasset" boolean, "isconsignmentclientinstaller" boolean);
-CREATE FUNCTION dbo."usp_getsalesorder_report"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_report_row" LANGUAGE sql STABLE AS $$
-    SELECT t."actualdeliverydatetime",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."isnonconforming",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."salesorderid",
-           t."salesorderno",
-           t."hasforeignasset",
-           t."salesorderlineforeignassetcount",
-           t."hasmissingasset",
-           t."reportdate",
-           t."hasmultipledisposalassettype",
-           t."hasmultiplerepatriationassettype",
-           t."hasmultipletriagerefurbishmentassettype",
-           t."hasprocessedasset",
-           t."isconsignmentclientinstaller"
-    FROM dbo."salesorder" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderid"
-$$;
 
 -- Silos/SalesOrder_SalesOrderLoadID
 CREATE FUNCTION dbo."usp_savesalesorder_salesorderloadid"(INOUT "salesorderid" integer DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL)
@@ -3701,114 +3528,26 @@ BEGIN
 END $$;
 
 -- Silos/SalesOrder_SalesOrderLoadList
-CREATE TYPE dbo."usp_getsalesorder_salesorderloadlist_row" AS ("salesorderloadid" integer, "salesorderid" integer, "salesorderno" integer, "salesorderstatusname" text, "locationname" text, "weighbridgeticketname" text, "unloadedweight" numeric, "scheduleddeliverydate" date, "scheduledcollectiondate" date, "actualdeliverydatetime" timestamp, "consignmentclientname" text, "expectedpalletcount" integer, "ischargeable" boolean, "originatorclientname" text, "isnotdelivered" boolean, "deliverypalletcount" integer, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getsalesorder_salesorderloadlist"("salesorderloadid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorder_salesorderloadlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."salesorderloadid",
-           t."salesorderid",
-           t."salesorderno",
-           (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."weighbridgeticketname",
-           t."unloadedweight",
-           t."scheduleddeliverydate",
-           t."scheduledcollectiondate",
-           t."actualdeliverydatetime",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."expectedpalletcount",
-           t."ischargeable",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
-           t."isnotdelivered",
-           t."deliverypalletcount",
-           t."trafficlightid"
-    FROM dbo."salesorder" t
-    WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
-    ORDER BY t."salesorderid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderAssetType
+-- SalesOrderLineImport
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderAssetType
-CREATE FUNCTION dbo."usp_processsalesorderassettype"("assettypeid" integer DEFAULT NULL, "salesorderassettypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "isselected" boolean DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    UPDATE dbo."salesorderassettype" AS t SET "assettypeid" = coalesce($1, t."assettypeid"), "salesorderid" = coalesce($3, t."salesorderid"), "isselected" = coalesce($4, false) WHERE t."salesorderassettypeid" = $2;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessSalesOrderAssetType', "usp_processsalesorderassettype"."salesorderassettypeid", '@AssetTypeID=' || coalesce($1::text, 'NULL') || ', ' || '@SalesOrderAssetTypeID=' || coalesce($2::text, 'NULL') || ', ' || '@SalesOrderID=' || coalesce($3::text, 'NULL') || ', ' || '@IsSelected=' || coalesce($4::text, 'NULL'));
-END $$;
-
--- Silos/SalesOrderAssetType_List
-CREATE TYPE dbo."usp_getsalesorderassettype_list_row" AS ("assettypeid" integer, "assettypename" text, "lastupdatedtext" text, "salesorderassettypeid" integer, "salesorderid" integer, "isselected" boolean);
-CREATE FUNCTION dbo."usp_getsalesorderassettype_list"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderassettype_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."lastupdatedtext",
-           t."salesorderassettypeid",
-           t."salesorderid",
-           t."isselected"
-    FROM dbo."salesorderassettype" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderassettypeid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderFile
+-- SalesOrderLoad
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderFile
-CREATE TYPE dbo."usp_getsalesorderfile_row" AS ("filerefid" integer, "lastupdatedtext" text, "salesorderfileid" integer, "salesorderid" integer, "filereffullname" text);
-CREATE FUNCTION dbo."usp_getsalesorderfile"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderfile_row" LANGUAGE sql STABLE AS $$
-    SELECT t."filerefid",
-           t."lastupdatedtext",
-           t."salesorderfileid",
-           t."salesorderid",
-           t."filereffullname"
-    FROM dbo."salesorderfile" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderfileid"
-$$;
 
 -- Silos/SalesOrderFile
-CREATE FUNCTION dbo."usp_savesalesorderfile"("filerefid" integer DEFAULT NULL, INOUT "salesorderfileid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."salesorderfile" AS t ("filerefid", "salesorderid") VALUES ($1, $3) RETURNING t."salesorderfileid" INTO "usp_savesalesorderfile"."salesorderfileid";
-    ELSE
-        UPDATE dbo."salesorderfile" AS t SET "filerefid" = $1, "salesorderid" = $3 WHERE t."salesorderfileid" = $2;
-    END IF;
-END $$;
-
--- Silos/SalesOrderFile
-CREATE FUNCTION dbo."usp_deletesalesorderfile"("salesorderfileid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."salesorderfile" t WHERE t."salesorderfileid" = $1;
-END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderLine
+-- SalesOrderLoadStatus
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderLine_AdditionalAsset_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_additionalasset_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_additionalasset_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_additionalasset_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."isdisposal",
-           t."istriagerefurbishment",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($3 IS NULL OR t."salesorderid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ByDispatchLoadID
 CREATE TYPE dbo."usp_getsalesorderline_bydispatchloadid_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientname" text, "dispatchorderid" integer, "locationname" text, "modelgroupname" text, "ownerclientname" text, "salesorderlineid" integer, "trafficlightid" integer, "dispatchloadid" integer, "dispatchtoclientname" text, "dispatchtoclientid" integer, "stocklocationstocklocationname" text, "criticalfailurecategoryname" text, "dispatchlayerstocklocationfullname" text, "assetstatusname" text, "dispatchapprovedstatusname" text, "dispatchorderno" integer, "returnreasonname" text);
@@ -3911,116 +3650,22 @@ BEGIN
 END $$;
 
 -- Silos/SalesOrderLine_Destroyed_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_destroyed_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_destroyed_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_destroyed_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_DestructionApproved_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_destructionapproved_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_destructionapproved_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_destructionapproved_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."isdisposal",
-           t."istriagerefurbishment",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($3 IS NULL OR t."salesorderid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_DispatchApproved_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_dispatchapproved_reportlist_row" AS ("salesorderid" integer, "assettypename" text, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_dispatchapproved_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_dispatchapproved_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."salesorderid",
-           t."assettypename",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_Dispatched_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_dispatched_reportlist_row" AS ("salesorderid" integer, "assettypename" text, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_dispatched_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_dispatched_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."salesorderid",
-           t."assettypename",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ExpectedAsset_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_expectedasset_reportlist_row" AS ("assettypename" text, "isdisposal" boolean, "istriagerefurbishment" boolean, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_expectedasset_reportlist"("isdisposal" boolean DEFAULT NULL, "istriagerefurbishment" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_expectedasset_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."isdisposal",
-           t."istriagerefurbishment",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($3 IS NULL OR t."salesorderid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_FailedInWarranty_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_failedinwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_failedinwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_failedinwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_FailedNonWarranty_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_failednonwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_failednonwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_failednonwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_FailedOutWarranty_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_failedoutwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_failedoutwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_failedoutwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_FailedUnknownWarranty_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_failedunknownwarranty_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_failedunknownwarranty_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_failedunknownwarranty_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ForeignAssetActionText
 
@@ -4081,173 +3726,22 @@ $$;
 -- Silos/SalesOrderLine_OriginalServiceContractList
 
 -- Silos/SalesOrderLine_ProcessingComplete_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_processingcomplete_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_processingcomplete_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_processingcomplete_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_ReceivedAsset_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_receivedasset_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer, "totalrepatriationassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_receivedasset_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_receivedasset_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount",
-           t."totalrepatriationassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_RepatAssetActionList
-CREATE TYPE dbo."usp_getsalesorderline_repatassetactionlist_row" AS ("assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "consignmentclientname" text, "ownerclientname" text, "repatassetactionid" integer, "salesorderlineid" integer, "salesorderno" integer, "trafficlightid" integer, "repatassetdecisionname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatassetactionlist"("repatassetactionid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatassetactionlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelname",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypename",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."repatassetactionid",
-           t."salesorderlineid",
-           t."salesorderno",
-           t."trafficlightid",
-           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."repatassetdecisionid")
-    FROM dbo."salesorderline" t
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_RepatAssetActionText
 
 -- Silos/SalesOrderLine_RepatAssetDecisionInProgressList
 
 -- Silos/SalesOrderLine_RepatAssetDecisionReviewList
-CREATE TYPE dbo."usp_getsalesorderline_repatassetdecisionreviewlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "compositerepatassetdecisionbyuid" integer, "compositerepatassetdecisiondate" date, "compositerepatassetdecisionid" integer, "compositerepatassetdecisionname" text, "compositerepatassetdecisiontext" text, "consignmentclientname" text, "hassalesorderid" integer, "iscompositelastrepatassetdecision" boolean, "locationid" integer, "ownerclientid" integer, "ownerclientname" text, "pendingtransfersalesorderid" integer, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "trafficlightid" integer, "transferfromsalesorderno" text, "transfertosalesorderno" text, "shortrepatassetactiontext" text, "locationname" text, "badgeclientname" text, "labelclientname" text, "manufacturername" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatassetdecisionreviewlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assetstatusid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "compositerepatassetdecisionbyuid" integer DEFAULT NULL, "compositerepatassetdecisiondate" date DEFAULT NULL, "compositerepatassetdecisionid" integer DEFAULT NULL, "iscompositelastrepatassetdecision" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatassetdecisionreviewlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."compositerepatassetdecisionbyuid",
-           t."compositerepatassetdecisiondate",
-           t."compositerepatassetdecisionid",
-           (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."compositerepatassetdecisionid"),
-           t."compositerepatassetdecisiontext",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."hassalesorderid",
-           t."iscompositelastrepatassetdecision",
-           t."locationid",
-           t."ownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."pendingtransfersalesorderid",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."salesorderno",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."trafficlightid",
-           t."transferfromsalesorderno",
-           t."transfertosalesorderno",
-           t."shortrepatassetactiontext",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."badgeclientname",
-           t."labelclientname",
-           t."manufacturername"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assetstatusid" = $3)
-      AND ($4 IS NULL OR t."assettypeid" = $4)
-      AND ($9 IS NULL OR t."locationid" = $9)
-      AND ($10 IS NULL OR t."ownerclientid" = $10)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_RepatAssetDispatchDestructionList
-CREATE TYPE dbo."usp_getsalesorderline_repatassetdispatchdestructionlist_row" AS ("approvedfordispatchcount" integer, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "allownersnotificationexpiredcount" boolean, "compositeownerclientid" integer, "compositeownerclientname" text, "isapprovable" boolean, "isdispatchable" boolean, "dispatchrequiredcount" integer, "approvedfordestructioncount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_repatassetdispatchdestructionlist"("compositeownerclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_repatassetdispatchdestructionlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."approvedfordispatchcount",
-           t."assettypeid",
-           t."assettypename",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."allownersnotificationexpiredcount",
-           t."compositeownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           t."isapprovable",
-           t."isdispatchable",
-           t."dispatchrequiredcount",
-           t."approvedfordestructioncount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."compositeownerclientid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_SalesOrderLineInvoiceStatusID
 
 -- Silos/SalesOrderLine_ServiceContractTransferList
-CREATE TYPE dbo."usp_getsalesorderline_servicecontracttransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_servicecontracttransferlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isnotpendingtransfer" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_servicecontracttransferlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           t."assettypename",
-           t."badgeclientname",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."currentsalesorderid",
-           t."currentservicecontractid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."currentservicecontractid"),
-           t."filterassetstatusid",
-           t."isnotpendingtransfer",
-           t."ispendingtransfer",
-           t."isselected",
-           t."labelclientname",
-           t."locationid",
-           t."manufacturerid",
-           t."manufacturername",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."pendingtransfersalesorderid",
-           t."pendingtransfersalesorderno",
-           t."salesorderid",
-           t."salesorderlineid",
-           t."salesorderno",
-           t."stockcagestocklocationname",
-           t."trafficlightid",
-           t."criticalfailurecategoryid",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."stocklayerstocklocationfullname"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
-      AND ($3 IS NULL OR t."assettypeid" = $3)
-      AND ($4 IS NULL OR t."consignmentclientid" = $4)
-      AND ($7 IS NULL OR t."filterassetstatusid" = $7)
-      AND ($9 IS NULL OR t."locationid" = $9)
-      AND ($10 IS NULL OR t."manufacturerid" = $10)
-      AND ($11 IS NULL OR t."salesorderid" = $11)
-      AND ($12 IS NULL OR upper(t."stockcagestocklocationname") = upper($12))
-      AND ($13 IS NULL OR t."criticalfailurecategoryid" = $13)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_SimpleList
 CREATE TYPE dbo."usp_getsalesorderline_simplelist_row" AS ("assetid" integer, "salesorderlineid" integer, "salesorderno" integer, "clientid" integer, "salesorderid" integer, "salesorderlinetext" text, "isinstock" boolean);
@@ -4267,28 +3761,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_simplelist_row" LANGUAGE sql STABLE AS 
 $$;
 
 -- Silos/SalesOrderLine_Stored_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_stored_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_stored_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_stored_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_TriageAsset_ReportList
-CREATE TYPE dbo."usp_getsalesorderline_triageasset_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
-CREATE FUNCTION dbo."usp_getsalesorderline_triageasset_reportlist"("salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_triageasset_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypename",
-           t."salesorderid",
-           t."totalassetcount"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."salesorderid" = $1)
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_UndoForeignAssetDecision
 CREATE FUNCTION dbo."usp_processsalesorderline_undoforeignassetdecision"("salesorderlineid" integer DEFAULT NULL)
@@ -4347,7 +3821,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_webaudittrail_row" LANGUAGE sql STABLE 
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderLineFile
+-- SalesOrderMode
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderLineFile
@@ -4370,68 +3844,19 @@ $$;
 -- Silos/SalesOrderLineFile_Import
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderLineImport
+-- SalesOrderStatus
 -- ----------------------------------------------------------------------------------------------------
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderLoad
+-- SalesOrderTransferLine
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderLoad_List
-CREATE TYPE dbo."usp_getsalesorderload_list_row" AS ("drivername" text, "filtersalesorderid" integer, "haulierbookingref" text, "haulierid" integer, "hauliername" text, "hauliertypeid" integer, "lastupdatedtext" text, "loadno" integer, "loadtypeid" integer, "loadtypename" text, "salesordercount" integer, "salesorderloadid" integer, "vehiclereg" text, "filterconsignmentclientid" integer, "salesorderloadstatusname" text, "trafficlightid" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "hauliertypename" text, "filtersalesorderloadstatusid" integer, "originatorclientnametext" text);
-CREATE FUNCTION dbo."usp_getsalesorderload_list"("filtersalesorderid" integer DEFAULT NULL, "haulierid" integer DEFAULT NULL, "hauliertypeid" integer DEFAULT NULL, "loadno" integer DEFAULT NULL, "loadtypeid" integer DEFAULT NULL, "filterconsignmentclientid" integer DEFAULT NULL, "filtersalesorderloadstatusid" integer DEFAULT NULL, "scheduleddeliverydatefrom" date DEFAULT NULL, "scheduleddeliverydateto" date DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderload_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."drivername",
-           t."filtersalesorderid",
-           t."haulierbookingref",
-           t."haulierid",
-           (SELECT x."hauliername" FROM dbo."haulier" x WHERE x."haulierid" = t."haulierid"),
-           t."hauliertypeid",
-           t."lastupdatedtext",
-           t."loadno",
-           t."loadtypeid",
-           (SELECT x."loadtypename" FROM dbo."loadtype" x WHERE x."loadtypeid" = t."loadtypeid"),
-           (SELECT count(*)::int FROM dbo."salesorder" x WHERE x."salesorderloadid" = t."salesorderloadid"),
-           t."salesorderloadid",
-           t."vehiclereg",
-           t."filterconsignmentclientid",
-           t."salesorderloadstatusname",
-           t."trafficlightid",
-           t."scheduledcollectiondate",
-           t."scheduleddeliverydate",
-           (SELECT x."hauliertypename" FROM dbo."hauliertype" x WHERE x."hauliertypeid" = t."hauliertypeid"),
-           t."filtersalesorderloadstatusid",
-           t."originatorclientnametext"
-    FROM dbo."salesorderload" t
-    WHERE ($2 IS NULL OR t."haulierid" = $2)
-      AND ($5 IS NULL OR t."loadtypeid" = $5)
-    ORDER BY t."salesorderloadid"
-$$;
 
 -- Silos/SalesOrderLoad_Search
-CREATE TYPE dbo."usp_getsalesorderload_search_row" AS ("haulierbookingref" text, "hauliername" text, "isactive" boolean, "loadno" integer, "loadtypename" text, "salesorderloadid" integer, "vehiclereg" text, "salesordercount" integer, "salesorderloadstatusname" text, "trafficlightid" integer, "scheduledcollectiondate" date, "scheduleddeliverydate" date, "originatorclientnametext" text);
-CREATE FUNCTION dbo."usp_getsalesorderload_search"("dbsearchtext" text DEFAULT NULL, "isactive" boolean DEFAULT NULL, "salesorderloadid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderload_search_row" LANGUAGE sql STABLE AS $$
-    SELECT t."haulierbookingref",
-           (SELECT x."hauliername" FROM dbo."haulier" x WHERE x."haulierid" = t."haulierid"),
-           t."isactive",
-           t."loadno",
-           (SELECT x."loadtypename" FROM dbo."loadtype" x WHERE x."loadtypeid" = t."loadtypeid"),
-           t."salesorderloadid",
-           t."vehiclereg",
-           (SELECT count(*)::int FROM dbo."salesorder" x WHERE x."salesorderloadid" = t."salesorderloadid"),
-           t."salesorderloadstatusname",
-           t."trafficlightid",
-           t."scheduledcollectiondate",
-           t."scheduleddeliverydate",
-           t."originatorclientnametext"
-    FROM dbo."salesorderload" t
-    WHERE ($3 IS NULL OR t."salesorderloadid" = $3)
-    ORDER BY t."salesorderloadid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderLoadStatus
+-- SalesOrderTransferLineImport
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderLoadStatus
@@ -4445,13 +3870,13 @@ RETURNS SETOF dbo."usp_getsalesorderloadstatus_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderMode
+-- SalesOrderType
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderMode_Overnight
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderStatus
+-- ServerEdition
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderStatus
@@ -4465,7 +3890,7 @@ RETURNS SETOF dbo."usp_getsalesorderstatus_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderTransferLine
+-- ServiceContract
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderTransferLine
@@ -4489,36 +3914,17 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderTransferLineImport
+-- ServiceContractAssignment
 -- ----------------------------------------------------------------------------------------------------
 
 -- ----------------------------------------------------------------------------------------------------
--- SalesOrderType
+-- ServiceContractFile
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SalesOrderType
-CREATE TYPE dbo."usp_getsalesordertype_row" AS ("salesordertypeid" integer, "salesordertypename" text, "isincoming" boolean, "istransfer" boolean, "isrepatriationtransfer" boolean, "isuseroption" boolean, "assetserialno" text, "assettypename" text, "rowno" integer, "salesorderid" integer, "importtransferorderlineid" integer, "servicecontractname" text);
-CREATE FUNCTION dbo."usp_getsalesordertype"("salesordertypeid" integer DEFAULT NULL, "isuseroption" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesordertype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."salesordertypeid",
-           t."salesordertypename",
-           t."isincoming",
-           t."istransfer",
-           t."isrepatriationtransfer",
-           t."isuseroption",
-           t."assetserialno",
-           t."assettypename",
-           t."rowno",
-           t."salesorderid",
-           t."importtransferorderlineid",
-           t."servicecontractname"
-    FROM dbo."salesordertype" t
-    WHERE ($1 IS NULL OR t."salesordertypeid" = $1)
-    ORDER BY t."salesordertypeid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
--- ServerEdition
+-- ServiceContractItemImport
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ServerEdition
@@ -4531,7 +3937,7 @@ RETURNS SETOF dbo."usp_system_getserveredition_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- ServiceContract
+-- ServiceContractItem
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ServiceContract
@@ -4566,7 +3972,7 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- ServiceContractAssignment
+-- ServiceContractModel
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ServiceContractAssignment
@@ -4590,7 +3996,7 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- ServiceContractFile
+-- ServiceItem
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ServiceContractFile
@@ -4602,15 +4008,15 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- ServiceContractItemImport
+-- ServiceItemFailureCategory
 -- ----------------------------------------------------------------------------------------------------
 
 -- ----------------------------------------------------------------------------------------------------
--- ServiceContractItem
+-- ServiceItemType
 -- ----------------------------------------------------------------------------------------------------
 
 -- ----------------------------------------------------------------------------------------------------
--- ServiceContractModel
+-- ServiceType
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ServiceContractModel
@@ -4647,7 +4053,7 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- ServiceItem
+-- SmartMeterGroup
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ServiceItem
@@ -4671,7 +4077,7 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- ServiceItemFailureCategory
+-- StockLocation
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ServiceItemFailureCategory
@@ -4695,11 +4101,11 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- ServiceItemType
+-- StockLocationMovement
 -- ----------------------------------------------------------------------------------------------------
 
 -- ----------------------------------------------------------------------------------------------------
--- ServiceType
+-- StockLocationStatus
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ServiceType_All
@@ -4714,7 +4120,7 @@ RETURNS SETOF dbo."usp_getservicetype_all_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- SmartMeterGroup
+-- StockLocationType
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/SmartMeterGroup
@@ -4728,7 +4134,7 @@ RETURNS SETOF dbo."usp_getsmartmetergroup_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- StockLocation
+-- StockTake
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StockLocation
@@ -4760,15 +4166,15 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- StockLocationMovement
+-- StocktakeAsset
 -- ----------------------------------------------------------------------------------------------------
 
 -- ----------------------------------------------------------------------------------------------------
--- StockLocationStatus
+-- StocktakeAssetAudit
 -- ----------------------------------------------------------------------------------------------------
 
 -- ----------------------------------------------------------------------------------------------------
--- StockLocationType
+-- StocktakeAssetAuditImport
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StockLocationType_SimpleList
@@ -4782,7 +4188,7 @@ RETURNS SETOF dbo."usp_getstocklocationtype_simplelist_row" LANGUAGE sql STABLE 
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- StockTake
+-- StocktakeItem
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StockTake
@@ -4897,7 +4303,7 @@ RETURNS SETOF dbo."usp_getstocktake_simplelist_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- StocktakeAsset
+-- StocktakeItemStatus
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StocktakeAsset
@@ -4963,7 +4369,7 @@ RETURNS SETOF dbo."usp_getstocktakeasset_weblist_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- StocktakeAssetAudit
+-- StocktakeStatus
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StocktakeAssetAudit
@@ -4992,11 +4398,11 @@ RETURNS SETOF dbo."usp_getstocktakeassetaudit_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- StocktakeAssetAuditImport
+-- StocktakeStockLocation
 -- ----------------------------------------------------------------------------------------------------
 
 -- ----------------------------------------------------------------------------------------------------
--- StocktakeItem
+-- StocktakeType
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StocktakeItem
@@ -5026,7 +4432,7 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- StocktakeItemStatus
+-- TemplateFile
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StocktakeItemStatus
@@ -5045,7 +4451,7 @@ RETURNS SETOF dbo."usp_getstocktakeitemstatus_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- StocktakeStatus
+-- Title
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StocktakeStatus
@@ -5059,7 +4465,7 @@ RETURNS SETOF dbo."usp_getstocktakestatus_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- StocktakeStockLocation
+-- TrafficLight
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StocktakeStockLocation
@@ -5159,7 +4565,7 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_stocklocationlist_row" LANGUAGE
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- StocktakeType
+-- TwoFactorDevice
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StocktakeType
@@ -5177,7 +4583,7 @@ RETURNS SETOF dbo."usp_getstocktaketype_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- TemplateFile
+-- UndoDispatchApprovalImport
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/TemplateFile
@@ -5189,7 +4595,7 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- Title
+-- UndoDispatchApproval
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/Title
@@ -5215,7 +4621,7 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- TrafficLight
+-- UndoRepatAssetActionImport
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/TrafficLight
@@ -5264,7 +4670,7 @@ RETURNS SETOF dbo."usp_system_gettrafficlight_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- TwoFactorDevice
+-- UndoRepatAssetAction
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/TwoFactorDevice_Overnight
@@ -5276,23 +4682,23 @@ BEGIN
 END $$;
 
 -- ----------------------------------------------------------------------------------------------------
--- UndoDispatchApprovalImport
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
--- UndoDispatchApproval
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
--- UndoRepatAssetActionImport
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
--- UndoRepatAssetAction
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
 -- VATRate
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- VATType
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- WebsiteAction
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- WorkflowType
+-- ----------------------------------------------------------------------------------------------------
+
+-- ----------------------------------------------------------------------------------------------------
+-- YNAnswer
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/VATRate
@@ -5332,10 +4738,6 @@ BEGIN
     DELETE FROM dbo."vatrate" t WHERE t."vatrateid" = $1;
 END $$;
 
--- ----------------------------------------------------------------------------------------------------
--- VATType
--- ----------------------------------------------------------------------------------------------------
-
 -- Silos/VATType
 CREATE TYPE dbo."usp_getvattype_row" AS ("vattypeid" integer, "vattypename" text);
 CREATE FUNCTION dbo."usp_getvattype"()
@@ -5345,10 +4747,6 @@ RETURNS SETOF dbo."usp_getvattype_row" LANGUAGE sql STABLE AS $$
     FROM dbo."vattype" t
     ORDER BY t."vattypeid"
 $$;
-
--- ----------------------------------------------------------------------------------------------------
--- WebsiteAction
--- ----------------------------------------------------------------------------------------------------
 
 -- Silos/WebsiteAction
 CREATE TYPE dbo."usp_system_getwebsiteaction_row" AS ("addedbyuserdisplayname" text, "addeddatetime" timestamp, "iswebsiteoffline" boolean);
@@ -5360,14 +4758,6 @@ RETURNS SETOF dbo."usp_system_getwebsiteaction_row" LANGUAGE sql STABLE AS $$
     FROM dbo."websiteaction" t
     ORDER BY t."websiteactionid"
 $$;
-
--- ----------------------------------------------------------------------------------------------------
--- WorkflowType
--- ----------------------------------------------------------------------------------------------------
-
--- ----------------------------------------------------------------------------------------------------
--- YNAnswer
--- ----------------------------------------------------------------------------------------------------
 
 -- Silos/YNAnswer_PassFail
 CREATE TYPE dbo."usp_getynanswer_passfail_row" AS ("ynanswerid" integer, "ynanswername" text);

@@ -36,7 +36,7 @@ CREATE FUNCTION dbo.usp_GetSalesOrderLine_RepatSummaryList(CompositeOwnerClientI
         HasSuggestedOwnerEmailNotSent boolean DEFAULT NULL, HasActiveRepatAssetSuggestedOwnerRecipient boolean DEFAULT NULL)
 RETURNS SETOF dbo.usp_getsalesorderline_repatsummarylist_row LANGUAGE sql STABLE AS $$
     SELECT s.n4, s.n5, s.n6, s.n9, s.n10, s.clientid, coalesce(s.clientname, 'Industry List'), s.n7 > 0, s.n8 > 0, s.n1 > 0, s.n7, s.n8,
-           NULL::integer, s.total, s.n1, s.n2, s.n3, s.clientid IS NOT NULL, s.n9 > 0 AND s.n10 > 0, s.n11, (s.n2 + s.n5) > 0 AND s.n8 = 0,
+           NULL::integer, s.total, s.n1, s.n2, s.n3, s.clientid IS NOT NULL, s.n6 + s.n9 + s.n10 + s.n11 > 0, s.n11, (s.n2 + s.n5) > 0 AND s.n8 = 0,
            NOT s.recipient, s.recipient, s.undoimport, s.clientid IS NOT NULL AND NOT s.undoimport
     FROM (SELECT l.CompositeOwnerClientID AS clientid, (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = l.CompositeOwnerClientID) AS clientname,
                  count(*)::int AS total,
@@ -116,10 +116,12 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatlist_row" LANGUAGE sql STABLE AS $
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            t."returnreasonid",
            (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
-           t."handlingunitstocklocationname",
-           t."stocklocationname",
-           t."stocklocationstocklocationname"
-    FROM dbo."salesorderline" t
+           CASE WHEN p.stocklocationtypeid = 7 THEN p.stocklocationname END,
+           dbo.stocklocation_fullname(CASE WHEN c.stocklocationid IS NOT NULL THEN t."stocklayerstocklocationid" END),
+           dbo.stocklocation_fullname(CASE WHEN p.stocklocationtypeid = 7 THEN p.parentstocklocationid ELSE p.stocklocationid END)
+    FROM dbo."salesorderline" t -- in stock: its layer, and where its cage stands (a handling unit, or a place)
+    LEFT JOIN dbo.stocklocation c ON c.stocklocationid = t.stockcagestocklocationid AND t.isinstock
+    LEFT JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
     WHERE t."repatassetstatusid" IS NOT NULL AND ($1 IS NULL OR upper(t."assetserialno") = upper($1))
       AND ($2 IS NULL OR t."assettypeid" = $2)
       AND ($3 IS NULL OR t."compositeownerclientid" = $3)
