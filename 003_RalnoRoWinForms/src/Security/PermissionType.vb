@@ -57,6 +57,7 @@ Namespace Security
         AccessGranted = FullAccess
         Required = FullAccess
         AlwaysEnabled = FullAccess
+        Not_Applicable = FullAccess
         ViewAndEdit = FullAccess
         DoNotRestrictUsage = FullAccess
         UniversalFullAccess = FullAccess
@@ -288,7 +289,6 @@ Namespace Security
         Blanked = AccessDenied
         HiddenInactive = AccessDenied
         HidedDisabled = AccessDenied
-        Not_Applicable = AccessDenied
         AllUsersDenied = AccessDenied
         BlockIfInvisible = AccessDenied
         Disallow = AccessDenied
