@@ -1890,22 +1890,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_System_ProcessConfig_AzureLevelElevatedDateTime', NULL, NULL);
 END $$;
 
--- Silos/Config_ConveyorModeID
-CREATE FUNCTION dbo."usp_processconfig_conveyormodeid"("conveyormodeid" integer DEFAULT NULL, "deliverypalletstocklocationname" text DEFAULT NULL, INOUT "configid" integer DEFAULT NULL, "dispatchpickdispatchorderid" integer DEFAULT NULL, "dispatchpickstockcagestocklocationid" integer DEFAULT NULL, "stocktakeresortstocktakestocklocationid" integer DEFAULT NULL, "postcheckinstocktakestocklocationid" integer DEFAULT NULL, "dispatchpalletresortstocktakestocklocationid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        "usp_processconfig_conveyormodeid"."configid" := (SELECT min(c."configid") FROM dbo."config" c);
-    END IF;
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."config" AS t ("conveyormodeid", "deliverypalletstocklocationname", "dispatchpickdispatchorderid", "dispatchpickstockcagestocklocationid", "stocktakeresortstocktakestocklocationid", "postcheckinstocktakestocklocationid", "dispatchpalletresortstocktakestocklocationid") VALUES ($1, $2, $4, $5, $6, $7, $8) RETURNING t."configid" INTO "usp_processconfig_conveyormodeid"."configid";
-    ELSE
-        UPDATE dbo."config" AS t SET "conveyormodeid" = coalesce($1, t."conveyormodeid"), "deliverypalletstocklocationname" = coalesce($2, t."deliverypalletstocklocationname"), "dispatchpickdispatchorderid" = coalesce($4, t."dispatchpickdispatchorderid"), "dispatchpickstockcagestocklocationid" = coalesce($5, t."dispatchpickstockcagestocklocationid"), "stocktakeresortstocktakestocklocationid" = coalesce($6, t."stocktakeresortstocktakestocklocationid"), "postcheckinstocktakestocklocationid" = coalesce($7, t."postcheckinstocktakestocklocationid"), "dispatchpalletresortstocktakestocklocationid" = coalesce($8, t."dispatchpalletresortstocktakestocklocationid") WHERE t."configid" = $3;
-    END IF;
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessConfig_ConveyorModeID', "usp_processconfig_conveyormodeid"."configid", '@ConveyorModeID=' || coalesce($1::text, 'NULL') || ', ' || '@DeliveryPalletStockLocationName=' || coalesce($2::text, 'NULL') || ', ' || '@ConfigID=' || coalesce($3::text, 'NULL') || ', ' || '@DispatchPickDispatchOrderID=' || coalesce($4::text, 'NULL') || ', ' || '@DispatchPickStockCageStockLocationID=' || coalesce($5::text, 'NULL') || ', ' || '@StocktakeReSortStocktakeStockLocationID=' || coalesce($6::text, 'NULL') || ', ' || '@PostCheckInStocktakeStockLocationID=' || coalesce($7::text, 'NULL') || ', ' || '@DispatchPalletReSortStocktakeStockLocationID=' || coalesce($8::text, 'NULL'));
-END $$;
-
 -- Silos/Config_Deployment
 CREATE TYPE dbo."usp_system_getconfig_deployment_row" AS ("databaseid" integer, "deploymentdatetime" timestamp, "isdeploymentinprogress" boolean, "iswebcacheexpiry" boolean, "iswebsiteoffline" boolean);
 CREATE FUNCTION dbo."usp_system_getconfig_deployment"()

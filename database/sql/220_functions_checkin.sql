@@ -24,6 +24,7 @@ DECLARE
     v_clientid integer;
     v_isnew boolean := coalesce($7, 0) = 0;
     v_match record;
+    v_line record;
 BEGIN
     IF $4 IS NULL OR btrim($4) = '' THEN
         RAISE EXCEPTION '*An asset serial number is required to check in';
@@ -33,6 +34,12 @@ BEGIN
     END IF;
     SELECT o.ConsignmentClientID INTO v_clientid FROM dbo.SalesOrder o WHERE o.SalesOrderID = $2;
     SELECT * INTO v_match FROM dbo.usp_GetSalesOrderLine_AssetMatchTypeID($4, $5, $10, $11, $2);
+    SELECT l.AssetModelID, l.AssetTypeID, l.ManufacturerID, l.ServiceContractID INTO v_line
+    FROM dbo.SalesOrderLine l WHERE l.SalesOrderLineID = $7; -- the expected line's, for what the call leaves out
+    usp_ProcessSalesOrderLine_CheckIn.AssetModelID := coalesce($3, v_line.AssetModelID);
+    usp_ProcessSalesOrderLine_CheckIn.AssetTypeID := coalesce($5, v_line.AssetTypeID);
+    usp_ProcessSalesOrderLine_CheckIn.ManufacturerID := coalesce($8, v_line.ManufacturerID);
+    usp_ProcessSalesOrderLine_CheckIn.ServiceContractID := coalesce($19, v_line.ServiceContractID);
     IF v_assetid IS NULL THEN
         SELECT a.AssetID INTO v_assetid FROM dbo.Asset a WHERE upper(a.AssetSerialNo) = upper(btrim($4))
         ORDER BY a.AssetID DESC LIMIT 1;

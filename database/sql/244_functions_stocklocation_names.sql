@@ -519,8 +519,10 @@ RETURNS SETOF dbo."usp_getasset_stocktakesearch_row" LANGUAGE sql STABLE AS $$
            t."moduleserialno",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
            t."stocklocationfullname",
-           t."stocktakeitemstatusid",
-           t."stocktakestocklocationid",
+           -- what a scan in the stocktake place gives: Expected when pending there, Duplicate when scanned already, else Unexpected
+           coalesce((SELECT CASE WHEN s."stocktakeitemstatusid" = 6 THEN 1 ELSE 5 END FROM dbo."stocktakeasset" s
+                     WHERE s."stocktakestocklocationid" = $1 AND s."assetid" = t."assetid" LIMIT 1), 2),
+           $1,
            t."assetstatusid",
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
            t."servicecontractid",

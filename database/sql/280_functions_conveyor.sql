@@ -51,25 +51,50 @@ UPDATE dbo."trafficlight" AS t SET "backcolorhex" = v.b, "forecolorhex" = v.f
 FROM (VALUES (1, '00B050', 'FFFFFF'), (2, 'FFC000', '000000'), (3, 'FF0000', 'FFFFFF'), (4, '0070C0', 'FFFFFF'), (5, 'FFFF00', '000000')) AS v (id, b, f)
 WHERE t."trafficlightid" = v.id AND t."backcolorhex" IS NULL;
 
--- The settings row with the flags and name of its mode and the number of lanes and owner lanes.
+-- The settings row with the flags and name of its mode, the number of lanes and owner lanes, and the
+-- stocktake, stocktake ref and stock cage (or dispatch pallet) of each re-sort place it keeps.
 CREATE TYPE dbo."usp_getconfig_conveyormode_row" AS ("conveyormodeid" integer, "ischeckin" boolean, "ispostcheckinresort" boolean, "configid" integer, "deliverypalletstocklocationname" text, "postcheckinstockcagestocklocationname" text, "conveyorlanecount" integer, "conveyorlaneownerclientcount" integer, "conveyormodename" text, "dispatchpickdispatchorderid" integer, "dispatchpickstockcagestocklocationid" integer, "isdispatchpick" boolean, "isstocktakeresort" boolean, "stocktakeresortstocktakeid" integer, "dispatchpickstockcagestocklocationname" text, "postcheckinresortstocktakeid" integer, "postcheckinresortstocktakeref" text, "stocktakeresortstocktakeref" text, "postcheckinstocktakestocklocationid" integer, "stocktakeresortstocktakestocklocationid" integer, "stocktakeresortstockcagestocklocationname" text, "dispatchpalletresortdispatchpalletname" text, "dispatchpalletresortstocktakeid" integer, "dispatchpalletresortstocktakeref" text, "dispatchpalletresortstocktakestocklocationid" integer, "isdispatchpalletresort" boolean, "isthn" boolean);
 CREATE FUNCTION dbo."usp_getconfig_conveyormode"("configid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getconfig_conveyormode_row" LANGUAGE sql STABLE AS $$
     SELECT t."conveyormodeid", coalesce(m."ischeckin", false), coalesce(m."ispostcheckinresort", false), t."configid",
-           t."deliverypalletstocklocationname", t."postcheckinstockcagestocklocationname",
+           t."deliverypalletstocklocationname", pl."stocklocationname",
            (SELECT count(*)::int FROM dbo."conveyorlane"), (SELECT count(*)::int FROM dbo."conveyorlaneownerclient"),
            m."modename", t."dispatchpickdispatchorderid", t."dispatchpickstockcagestocklocationid",
-           coalesce(m."isdispatchpick", false), coalesce(m."isstocktakeresort", false), t."stocktakeresortstocktakeid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpickstockcagestocklocationid"), t."postcheckinresortstocktakeid", t."postcheckinresortstocktakeref",
-           t."stocktakeresortstocktakeref", t."postcheckinstocktakestocklocationid", t."stocktakeresortstocktakestocklocationid",
-           t."stocktakeresortstockcagestocklocationname", t."dispatchpalletresortdispatchpalletname",
-           t."dispatchpalletresortstocktakeid", t."dispatchpalletresortstocktakeref",
+           coalesce(m."isdispatchpick", false), coalesce(m."isstocktakeresort", false), sl."stocktakeid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."dispatchpickstockcagestocklocationid"), pl."stocktakeid",
+           (SELECT x."stocktakeref" FROM dbo."stocktake" x WHERE x."stocktakeid" = pl."stocktakeid"),
+           (SELECT x."stocktakeref" FROM dbo."stocktake" x WHERE x."stocktakeid" = sl."stocktakeid"),
+           t."postcheckinstocktakestocklocationid", t."stocktakeresortstocktakestocklocationid",
+           sl."stocklocationname", dl."stocklocationname", dl."stocktakeid",
+           (SELECT x."stocktakeref" FROM dbo."stocktake" x WHERE x."stocktakeid" = dl."stocktakeid"),
            t."dispatchpalletresortstocktakestocklocationid", coalesce(m."isdispatchpalletresort", false), t."isthn"
     FROM dbo."config" t
     LEFT JOIN dbo."conveyormode" m ON m."conveyormodeid" = t."conveyormodeid"
+    LEFT JOIN dbo."stocktakestocklocation" pl ON pl."stocktakestocklocationid" = t."postcheckinstocktakestocklocationid"
+    LEFT JOIN dbo."stocktakestocklocation" sl ON sl."stocktakestocklocationid" = t."stocktakeresortstocktakestocklocationid"
+    LEFT JOIN dbo."stocktakestocklocation" dl ON dl."stocktakestocklocationid" = t."dispatchpalletresortstocktakestocklocationid"
     WHERE ($1 IS NULL OR t."configid" = $1)
     ORDER BY t."configid"
 $$;
+
+-- Conveyor Settings' Save: the mode and its places; a check-in delivery pallet must be a known delivery pallet.
+CREATE FUNCTION dbo."usp_processconfig_conveyormodeid"("conveyormodeid" integer DEFAULT NULL, "deliverypalletstocklocationname" text DEFAULT NULL, INOUT "configid" integer DEFAULT NULL, "dispatchpickdispatchorderid" integer DEFAULT NULL, "dispatchpickstockcagestocklocationid" integer DEFAULT NULL, "stocktakeresortstocktakestocklocationid" integer DEFAULT NULL, "postcheckinstocktakestocklocationid" integer DEFAULT NULL, "dispatchpalletresortstocktakestocklocationid" integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+#variable_conflict use_column
+BEGIN
+    IF nullif(btrim($2), '') IS NOT NULL AND NOT EXISTS (SELECT 1 FROM dbo."stocklocation" p
+            WHERE p."stocklocationtypeid" = 2 AND upper(p."stocklocationname") = upper(btrim($2))) THEN
+        RAISE EXCEPTION '*Delivery Pallet ''%'' does not exist', btrim($2);
+    END IF;
+    IF $3 IS NULL OR $3 = 0 THEN
+        "usp_processconfig_conveyormodeid"."configid" := (SELECT min(c."configid") FROM dbo."config" c);
+    END IF;
+    IF $3 IS NULL OR $3 = 0 THEN
+        INSERT INTO dbo."config" AS t ("conveyormodeid", "deliverypalletstocklocationname", "dispatchpickdispatchorderid", "dispatchpickstockcagestocklocationid", "stocktakeresortstocktakestocklocationid", "postcheckinstocktakestocklocationid", "dispatchpalletresortstocktakestocklocationid") VALUES ($1, $2, $4, $5, $6, $7, $8) RETURNING t."configid" INTO "usp_processconfig_conveyormodeid"."configid";
+    ELSE
+        UPDATE dbo."config" AS t SET "conveyormodeid" = coalesce($1, t."conveyormodeid"), "deliverypalletstocklocationname" = coalesce($2, t."deliverypalletstocklocationname"), "dispatchpickdispatchorderid" = coalesce($4, t."dispatchpickdispatchorderid"), "dispatchpickstockcagestocklocationid" = coalesce($5, t."dispatchpickstockcagestocklocationid"), "stocktakeresortstocktakestocklocationid" = coalesce($6, t."stocktakeresortstocktakestocklocationid"), "postcheckinstocktakestocklocationid" = coalesce($7, t."postcheckinstocktakestocklocationid"), "dispatchpalletresortstocktakestocklocationid" = coalesce($8, t."dispatchpalletresortstocktakestocklocationid") WHERE t."configid" = $3;
+    END IF;
+END $$;
 
 -- What the conveyor web service reads of the settings: the mode by id and name, the check-in pallet.
 CREATE TYPE dbo."usp_getconfig_conveyorwebdetails_row" AS ("configid" integer, "stocktakefullname" text, "stocktakeid" integer, "stocktakestocklocationid" integer, "stocklocationname" text, "conveyormodename" text, "dispatchpickstockcagestocklocationid" integer, "dispatchpickdispatchorderid" integer, "dispatchpickstockcagestocklocationname" text, "dispatchpickdispatchordernotext" text, "conveyormodeid" integer, "deliverypalletstocklocationid" integer, "deliverypalletstocklocationname" text);
@@ -124,7 +149,7 @@ $$;
 
 -- Checks in the asset of an AssetCheckIn row (saved by usp_SaveAssetCheckIn from the conveyor's call):
 -- in Check In mode the asset is checked in through usp_ProcessSalesOrderLine_CheckIn onto the configured
--- delivery pallet (its order's expected line where there is one), its line is put on the conveyor, and the row gets the lane it goes to; otherwise the row gets the error and the error lane.
+-- delivery pallet (refused when it is no known delivery pallet; its order's expected line where there is one), its line is put on the conveyor, and the row gets the lane it goes to; otherwise the row gets the error and the error lane.
 -- Called again on a row checked in (AssetCheckInFileImport, once its photos are stored), it marks it complete.
 CREATE FUNCTION dbo.usp_ProcessAssetCheckIn_Complete(INOUT AssetCheckinID integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -158,6 +183,8 @@ BEGIN
         v_error := 'The conveyor is not in Check In mode';
     ELSIF btrim(coalesce(r.AssetSerialNo, '')) = '' THEN
         v_error := 'An asset serial number is required';
+    ELSIF v_palletid IS NULL THEN
+        v_error := 'Delivery Pallet ' || coalesce(btrim(v_pallet), '') || ' does not exist';
     ELSE
         IF EXISTS (SELECT 1 FROM dbo.SalesOrderLine l WHERE l.IsConveyor AND upper(l.AssetSerialNo) = upper(btrim(r.AssetSerialNo))) THEN
             v_warning := 'Asset Serial No ' || btrim(r.AssetSerialNo) || ' was already on the conveyor';
@@ -169,14 +196,14 @@ BEGIN
             AssetCheckInID => r.AssetCheckInID, WebUID => r.WebUID, SalesOrderID => v_orderid,
             DeliveryPalletStockLocationID => v_palletid, SalesOrderLineID => v_lineid);
         SELECT l.AssetID INTO v_assetid FROM dbo.SalesOrderLine l WHERE l.SalesOrderLineID = v_lineid;
-        v_lane := dbo.fn_ConveyorLaneNo(v_assetid, v_mode.ConveyorModeID, true);
+        PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderlineid => v_lineid); -- its status, order no, arrival date and owner, as the check-in screen's totals
+        v_lane := dbo.fn_ConveyorLaneNo(v_assetid, v_mode.ConveyorModeID, true); -- by the owner the totals gave it
         IF v_lane IS NULL THEN
             v_error := 'No conveyor lane is set up for Asset Serial No ' || btrim(r.AssetSerialNo);
         END IF;
         UPDATE dbo.SalesOrderLine l SET IsConveyor = true, CheckedInDateTime = localtimestamp, WebUID = r.WebUID,
             ConveyorStockLocationName = 'Lane ' || coalesce(v_lane, '?')
         WHERE l.SalesOrderLineID = v_lineid;
-        PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderlineid => v_lineid); -- its status, order no and arrival date, as the check-in screen's totals
     END IF;
 
     IF v_error IS NOT NULL THEN
