@@ -2066,19 +2066,6 @@ END $$;
 -- ConveyorAsset
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ConveyorAsset
-CREATE TYPE dbo."usp_getconveyorasset_row" AS ("conveyorassetid" integer, "errormessage" text, "warningmessage" text, "laneno" text);
-CREATE FUNCTION dbo."usp_getconveyorasset"("conveyorassetid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getconveyorasset_row" LANGUAGE sql STABLE AS $$
-    SELECT t."conveyorassetid",
-           t."errormessage",
-           t."warningmessage",
-           t."laneno"
-    FROM dbo."conveyorasset" t
-    WHERE ($1 IS NULL OR t."conveyorassetid" = $1)
-    ORDER BY t."conveyorassetid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ConveyorLane
 -- ----------------------------------------------------------------------------------------------------
@@ -2155,23 +2142,6 @@ END $$;
 -- ConveyorMode
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ConveyorMode
-CREATE TYPE dbo."usp_getconveyormode_row" AS ("conveyormodeid" integer, "ischeckin" boolean, "ispostcheckinresort" boolean, "modename" text, "isdispatchpick" boolean, "isstocktakeresort" boolean, "isconveyoroutput" boolean, "isdispatchpalletresort" boolean);
-CREATE FUNCTION dbo."usp_getconveyormode"("conveyormodeid" integer DEFAULT NULL, "isconveyoroutput" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getconveyormode_row" LANGUAGE sql STABLE AS $$
-    SELECT t."conveyormodeid",
-           t."ischeckin",
-           t."ispostcheckinresort",
-           t."modename",
-           t."isdispatchpick",
-           t."isstocktakeresort",
-           t."isconveyoroutput",
-           t."isdispatchpalletresort"
-    FROM dbo."conveyormode" t
-    WHERE ($1 IS NULL OR t."conveyormodeid" = $1)
-    ORDER BY t."conveyormodeid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ConveyorOutput
 -- ----------------------------------------------------------------------------------------------------
@@ -2179,17 +2149,6 @@ $$;
 -- Silos/ConveyorOutput
 
 -- Silos/ConveyorOutput
-
--- Silos/ConveyorOutput_ByStockCageStockLocationID
-CREATE TYPE dbo."usp_getconveyoroutput_bystockcagestocklocationid_row" AS ("dispatchorderid" integer, "dispatchorderno" integer, "stockcagestocklocationid" integer);
-CREATE FUNCTION dbo."usp_getconveyoroutput_bystockcagestocklocationid"("stockcagestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getconveyoroutput_bystockcagestocklocationid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchorderid",
-           t."dispatchorderno",
-           t."stockcagestocklocationid"
-    FROM dbo."conveyoroutput" t
-    ORDER BY t."conveyoroutputid"
-$$;
 
 -- Silos/ConveyorOutput_Refresh
 
@@ -3601,31 +3560,6 @@ $$;
 -- Movement
 -- ----------------------------------------------------------------------------------------------------
 
-
--- Silos/Movement_CheckInMovedFromConveyorList
-CREATE TYPE dbo."usp_getmovement_checkinmovedfromconveyorlist_row" AS ("addedbyuserintials" text, "addeddatetime" timestamp, "assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "consignmentclientname" text, "iscurrentuser" boolean, "isrecent" boolean, "modelgroupname" text, "movementid" integer, "salesorderid" integer, "servicecontractname" text, "tostocklocationfullname" text, "stockcagestocklocationid" integer, "fromstocklocationname" text);
-CREATE FUNCTION dbo."usp_getmovement_checkinmovedfromconveyorlist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getmovement_checkinmovedfromconveyorlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."addedbyuserintials",
-           t."addeddatetime",
-           t."assetid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."iscurrentuser",
-           t."isrecent",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           t."movementid",
-           t."salesorderid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."tostocklocationfullname",
-           t."stockcagestocklocationid",
-           t."fromstocklocationname"
-    FROM dbo."movement" t
-    ORDER BY t."movementid"
-$$;
 
 -- Silos/Movement_CheckInMovedFromConveyorWebList
 CREATE TYPE dbo."usp_getmovement_checkinmovedfromconveyorweblist_row" AS ("assetserialno" text, "movementid" integer, "clientid" integer, "webuid" integer);
@@ -5898,67 +5832,6 @@ $$;
 -- StockTake
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/StockTake
-CREATE TYPE dbo."usp_getstocktake_row" AS ("locationid" integer, "stocktakeid" integer, "stocktaketypeid" integer, "stocktakeref" text, "stocktakestocklocationcount" integer, "stocktakedate" date, "missingpercent" numeric, "consignmentclientid" integer, "iscancelled" boolean, "iscomplete" boolean, "stocktakestatusname" text, "trafficlightid" integer, "isnotcancelled" boolean, "missingtext" text, "pendingpercent" numeric, "pendingtext" text, "movementcount" integer, "stocklocationmovementcount" integer, "totalstocktakeassetcount" integer, "totalstocktakeitemcount" integer, "stocktakefullname" text, "expectedindifferenthupercent" numeric, "expectedindifferenthutext" text, "expectedinunexpectedhucount" integer, "missingfromunexpectedhucount" integer, "missinginmissinghupercent" numeric, "missinginmissinghutext" text, "pendinginunexpectedhucount" integer, "pendinginpendinghupercent" numeric, "pendinginpendinghutext" text, "isstockcageassetwithoutresort" boolean, "hasnostocktakeassetauditimport" boolean, "hasstocktakeassetauditimport" boolean, "hasstocktakeassetauditimport_invalidimport" boolean, "hasstocktakeassetauditimport_validimport" boolean, "isassetaudit" boolean, "missingfromassetauditpercent" numeric, "missingfromassetaudittext" text, "pendinginassetaudittext" text, "stocktakeassetauditimport_invalidcount" integer, "stocktakeassetauditimport_validcount" integer, "isnotassetaudit" boolean, "hasnostocktakeassetaudit" boolean, "hasstocktakeassetaudit" boolean, "stocktakeassetauditcount" integer, "pendinginassetauditpercent" numeric, "foundinassetauditpercent" numeric, "foundinassetaudittext" text, "allexpectedpercent" numeric, "allexpectedtext" text, "allunexpectedcount" integer, "isdispatchpalletassetwithresort" boolean);
-CREATE FUNCTION dbo."usp_getstocktake"("stocktakeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktake_row" LANGUAGE sql STABLE AS $$
-    SELECT t."locationid",
-           t."stocktakeid",
-           t."stocktaketypeid",
-           t."stocktakeref",
-           (SELECT count(*)::int FROM dbo."stocktakestocklocation" x WHERE x."stocktakeid" = t."stocktakeid"),
-           t."stocktakedate",
-           t."missingpercent",
-           t."consignmentclientid",
-           t."iscancelled",
-           t."iscomplete",
-           (SELECT x."stocktakestatusname" FROM dbo."stocktakestatus" x WHERE x."stocktakestatusid" = t."stocktakestatusid"),
-           t."trafficlightid",
-           t."isnotcancelled",
-           t."missingtext",
-           t."pendingpercent",
-           t."pendingtext",
-           (SELECT count(*)::int FROM dbo."movement" x WHERE x."stocktakeid" = t."stocktakeid"),
-           (SELECT count(*)::int FROM dbo."stocklocationmovement" x WHERE x."stocktakeid" = t."stocktakeid"),
-           t."totalstocktakeassetcount",
-           t."totalstocktakeitemcount",
-           t."stocktakefullname",
-           t."expectedindifferenthupercent",
-           t."expectedindifferenthutext",
-           t."expectedinunexpectedhucount",
-           t."missingfromunexpectedhucount",
-           t."missinginmissinghupercent",
-           t."missinginmissinghutext",
-           t."pendinginunexpectedhucount",
-           t."pendinginpendinghupercent",
-           t."pendinginpendinghutext",
-           t."isstockcageassetwithoutresort",
-           t."hasnostocktakeassetauditimport",
-           t."hasstocktakeassetauditimport",
-           t."hasstocktakeassetauditimport_invalidimport",
-           t."hasstocktakeassetauditimport_validimport",
-           t."isassetaudit",
-           t."missingfromassetauditpercent",
-           t."missingfromassetaudittext",
-           t."pendinginassetaudittext",
-           t."stocktakeassetauditimport_invalidcount",
-           t."stocktakeassetauditimport_validcount",
-           t."isnotassetaudit",
-           t."hasnostocktakeassetaudit",
-           t."hasstocktakeassetaudit",
-           (SELECT count(*)::int FROM dbo."stocktakeassetaudit" x WHERE x."stocktakeid" = t."stocktakeid"),
-           t."pendinginassetauditpercent",
-           t."foundinassetauditpercent",
-           t."foundinassetaudittext",
-           t."allexpectedpercent",
-           t."allexpectedtext",
-           t."allunexpectedcount",
-           t."isdispatchpalletassetwithresort"
-    FROM dbo."stocktake" t
-    WHERE ($1 IS NULL OR t."stocktakeid" = $1)
-    ORDER BY t."stocktakeid"
-$$;
-
 -- Silos/StockTake_Simple
 CREATE TYPE dbo."usp_getstocktake_simple_row" AS ("stocktakeid" integer, "stocktakefullname" text, "isstockcageassetwithoutresort" boolean, "isdispatchpalletassetwithresort" boolean);
 CREATE FUNCTION dbo."usp_getstocktake_simple"("stocktakeid" integer DEFAULT NULL)
@@ -5969,29 +5842,6 @@ RETURNS SETOF dbo."usp_getstocktake_simple_row" LANGUAGE sql STABLE AS $$
            t."isdispatchpalletassetwithresort"
     FROM dbo."stocktake" t
     WHERE ($1 IS NULL OR t."stocktakeid" = $1)
-    ORDER BY t."stocktakeid"
-$$;
-
--- Silos/Stocktake_List
-CREATE TYPE dbo."usp_getstocktake_list_row" AS ("locationid" integer, "locationname" text, "stocktakeid" integer, "stocktakeref" text, "stocktaketypeid" integer, "stocktaketypename" text, "stocktakedate" date, "consignmentclientid" integer, "consignmentclientname" text, "stocktakestatusid" integer, "stocktakestatusname" text, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getstocktake_list"("locationid" integer DEFAULT NULL, "stocktakeref" text DEFAULT NULL, "stocktaketypeid" integer DEFAULT NULL, "datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocktakestatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktake_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."locationid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."stocktakeid",
-           t."stocktakeref",
-           t."stocktaketypeid",
-           (SELECT x."stocktaketypename" FROM dbo."stocktaketype" x WHERE x."stocktaketypeid" = t."stocktaketypeid"),
-           t."stocktakedate",
-           t."consignmentclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."stocktakestatusid",
-           (SELECT x."stocktakestatusname" FROM dbo."stocktakestatus" x WHERE x."stocktakestatusid" = t."stocktakestatusid"),
-           t."trafficlightid"
-    FROM dbo."stocktake" t
-    WHERE ($1 IS NULL OR t."locationid" = $1)
-      AND ($3 IS NULL OR t."stocktaketypeid" = $3)
-      AND ($6 IS NULL OR t."consignmentclientid" = $6)
     ORDER BY t."stocktakeid"
 $$;
 
@@ -6013,57 +5863,6 @@ $$;
 -- StocktakeAsset
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/StocktakeAsset
-CREATE TYPE dbo."usp_getstocktakeasset_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientid" integer, "consignmentclientname" text, "hasmoduleserialno" boolean, "isassetmodelreq" boolean, "isbadgeclientreq" boolean, "iscompositemoduleserialnoreq" boolean, "islabelclientreq" boolean, "ismanufacturerserialnoreq" boolean, "ismoduleserialnoreq" boolean, "labelclientid" integer, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "modelgroupname" text, "moduleserialno" text, "servicecontractname" text, "stocktakeassetid" integer, "stocktakestocklocationid" integer, "stocktakeid" integer, "assetstatustrafficlightid" integer, "stocktakeitemstatusid" integer, "stocktakeitemstatustrafficlightid" integer, "servicecontractid" integer, "filerefid" integer, "isallfoundinassetaudit" boolean, "consignmentclientid" integer, "compositeownerclientname" text, "returnreasonname" text, "locationid" integer, "dispatchorderavailabletoprocessbyuid" integer, "dispatchorderid" integer, "dispatchorderno" integer, "isallinvalidasset" boolean, "isdispatchpalletassetwithresort" boolean, "isgasregulator" boolean);
-CREATE FUNCTION dbo."usp_getstocktakeasset"("stocktakeassetid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakeasset_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           t."assetserialno",
-           t."assetstatusid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."badgeclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."hasmoduleserialno",
-           t."isassetmodelreq",
-           t."isbadgeclientreq",
-           t."iscompositemoduleserialnoreq",
-           t."islabelclientreq",
-           t."ismanufacturerserialnoreq",
-           t."ismoduleserialnoreq",
-           t."labelclientid",
-           t."manufacturerid",
-           t."manufacturerserialno",
-           t."manufactureyear",
-           t."modelgroupname",
-           t."moduleserialno",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."stocktakeassetid",
-           t."stocktakestocklocationid",
-           t."stocktakeid",
-           t."assetstatustrafficlightid",
-           t."stocktakeitemstatusid",
-           t."stocktakeitemstatustrafficlightid",
-           t."servicecontractid",
-           t."filerefid",
-           t."isallfoundinassetaudit",
-           t."consignmentclientid",
-           t."compositeownerclientname",
-           t."returnreasonname",
-           t."locationid",
-           t."dispatchorderavailabletoprocessbyuid",
-           t."dispatchorderid",
-           t."dispatchorderno",
-           t."isallinvalidasset",
-           t."isdispatchpalletassetwithresort",
-           t."isgasregulator"
-    FROM dbo."stocktakeasset" t
-    WHERE ($1 IS NULL OR t."stocktakeassetid" = $1)
-    ORDER BY t."stocktakeassetid"
-$$;
-
 -- Silos/StocktakeAsset_WebList
 CREATE TYPE dbo."usp_getstocktakeasset_weblist_row" AS ("assetserialno" text, "stocktakeassetid" integer, "webuid" integer);
 CREATE FUNCTION dbo."usp_getstocktakeasset_weblist"("webuid" integer DEFAULT NULL)
@@ -6079,31 +5878,6 @@ $$;
 -- StocktakeAssetAudit
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/StocktakeAssetAudit
-CREATE TYPE dbo."usp_getstocktakeassetaudit_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "expectedstocklayerstocklocationfullname" text, "resortstocklayerstocklocationfullname" text, "stocktakeassetauditid" integer, "stocktakeid" integer, "stocktakeitemstatusname" text, "trafficlightid" integer, "hasresort" boolean, "filerefid" integer, "hasfilerefid" integer, "expectedstocklocationid" integer, "resortstocklocationid" integer);
-CREATE FUNCTION dbo."usp_getstocktakeassetaudit"("stocktakeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakeassetaudit_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assettypename",
-           t."consignmentclientname",
-           t."expectedstocklayerstocklocationfullname",
-           t."resortstocklayerstocklocationfullname",
-           t."stocktakeassetauditid",
-           t."stocktakeid",
-           t."stocktakeitemstatusname",
-           t."trafficlightid",
-           t."hasresort",
-           t."filerefid",
-           t."hasfilerefid",
-           t."expectedstocklocationid",
-           t."resortstocklocationid"
-    FROM dbo."stocktakeassetaudit" t
-    WHERE ($1 IS NULL OR t."stocktakeid" = $1)
-    ORDER BY t."stocktakeassetauditid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- StocktakeAssetAuditImport
 -- ----------------------------------------------------------------------------------------------------
@@ -6111,24 +5885,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- StocktakeItem
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/StocktakeItem
-CREATE TYPE dbo."usp_getstocktakeitem_row" AS ("stocklocationname" text, "stocktakeitemid" integer, "stocktakestocklocationid" integer, "stocklocationstocklocationname" text, "parenthandlingunitstocklocationname" text, "stocktakeitemstatusid" integer, "stocktakeitemstatusname" text, "trafficlightid" integer, "stocktakeid" integer);
-CREATE FUNCTION dbo."usp_getstocktakeitem"("stocktakeitemid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakeitem_row" LANGUAGE sql STABLE AS $$
-    SELECT t."stocklocationname",
-           t."stocktakeitemid",
-           t."stocktakestocklocationid",
-           t."stocklocationstocklocationname",
-           t."parenthandlingunitstocklocationname",
-           t."stocktakeitemstatusid",
-           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
-           t."trafficlightid",
-           t."stocktakeid"
-    FROM dbo."stocktakeitem" t
-    WHERE ($1 IS NULL OR t."stocktakeitemid" = $1)
-    ORDER BY t."stocktakeitemid"
-$$;
 
 -- Silos/StocktakeItem
 CREATE FUNCTION dbo."usp_deletestocktakeitem"("stocktakeitemid" integer DEFAULT NULL)
@@ -6141,21 +5897,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- StocktakeItemStatus
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/StocktakeItemStatus
-CREATE TYPE dbo."usp_getstocktakeitemstatus_row" AS ("stocktakeitemstatusid" integer, "stocktakeitemstatusname" text, "trafficlightid" integer, "isuseroption" boolean, "isallasset" boolean, "isallitem" boolean);
-CREATE FUNCTION dbo."usp_getstocktakeitemstatus"("stocktakeitemstatusid" integer DEFAULT NULL, "isuseroption" boolean DEFAULT NULL, "isallasset" boolean DEFAULT NULL, "isallitem" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakeitemstatus_row" LANGUAGE sql STABLE AS $$
-    SELECT t."stocktakeitemstatusid",
-           t."stocktakeitemstatusname",
-           t."trafficlightid",
-           t."isuseroption",
-           t."isallasset",
-           t."isallitem"
-    FROM dbo."stocktakeitemstatus" t
-    WHERE ($1 IS NULL OR t."stocktakeitemstatusid" = $1)
-    ORDER BY t."stocktakeitemstatusid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- StocktakeStatus
@@ -6176,100 +5917,12 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/StocktakeStockLocation
-CREATE TYPE dbo."usp_getstocktakestocklocation_row" AS ("haspending" boolean, "isassetaudit" boolean, "stocklocationname" text, "stocktakestocklocationid" integer, "stocklocationid" integer, "stocktakeid" integer, "locationid" integer, "stocktaketypeid" integer, "isdispatchpalletassetwithresort" boolean);
-CREATE FUNCTION dbo."usp_getstocktakestocklocation"("stocktakestocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakestocklocation_row" LANGUAGE sql STABLE AS $$
-    SELECT t."haspending",
-           t."isassetaudit",
-           t."stocklocationname",
-           t."stocktakestocklocationid",
-           t."stocklocationid",
-           t."stocktakeid",
-           t."locationid",
-           t."stocktaketypeid",
-           t."isdispatchpalletassetwithresort"
-    FROM dbo."stocktakestocklocation" t
-    WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
-    ORDER BY t."stocktakestocklocationid"
-$$;
-
--- Silos/StocktakeStockLocation
 CREATE FUNCTION dbo."usp_deletestocktakestocklocation"("stocktakestocklocationid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     DELETE FROM dbo."stocktakestocklocation" t WHERE t."stocktakestocklocationid" = $1;
 END $$;
-
--- Silos/StocktakeStockLocation_DispatchPalletList
-CREATE TYPE dbo."usp_getstocktakestocklocation_dispatchpalletlist_row" AS ("stocktakeid" integer, "stocktakestocklocationid" integer, "completeddatetime" timestamp, "completedbyuserinitials" text, "expectedcount" integer, "originalcount" integer, "unexpectedcount" integer, "stocklocationname" text, "missingcount" integer, "isnotcomplete" boolean, "pendingcount" integer, "stocklocationid" integer, "stocktakestatusname" text, "trafficlightid" integer, "locationname" text);
-CREATE FUNCTION dbo."usp_getstocktakestocklocation_dispatchpalletlist"("stocklocationname" text DEFAULT NULL, "stocktakeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakestocklocation_dispatchpalletlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."stocktakeid",
-           t."stocktakestocklocationid",
-           t."completeddatetime",
-           t."completedbyuserinitials",
-           t."expectedcount",
-           t."originalcount",
-           t."unexpectedcount",
-           t."stocklocationname",
-           t."missingcount",
-           t."isnotcomplete",
-           t."pendingcount",
-           t."stocklocationid",
-           t."stocktakestatusname",
-           t."trafficlightid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid")
-    FROM dbo."stocktakestocklocation" t
-    WHERE ($1 IS NULL OR upper(t."stocklocationname") = upper($1))
-      AND ($2 IS NULL OR t."stocktakeid" = $2)
-    ORDER BY t."stocktakestocklocationid"
-$$;
-
--- Silos/StocktakeStockLocation_SimpleList
-CREATE TYPE dbo."usp_getstocktakestocklocation_simplelist_row" AS ("stocklocationname" text, "stocktakestocklocationid" integer, "iscomplete" boolean, "stocktakeid" integer, "isinternal" boolean, "isnotcompleteorcancelled" boolean, "isstockcageassetwithresort" boolean);
-CREATE FUNCTION dbo."usp_getstocktakestocklocation_simplelist"("stocktakestocklocationid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, "isinternal" boolean DEFAULT NULL, "isnotcompleteorcancelled" boolean DEFAULT NULL, "isstockcageassetwithresort" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakestocklocation_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."stocklocationname",
-           t."stocktakestocklocationid",
-           t."iscomplete",
-           t."stocktakeid",
-           t."isinternal",
-           t."isnotcompleteorcancelled",
-           t."isstockcageassetwithresort"
-    FROM dbo."stocktakestocklocation" t
-    WHERE ($1 IS NULL OR t."stocktakestocklocationid" = $1)
-      AND ($2 IS NULL OR t."stocktakeid" = $2)
-    ORDER BY t."stocktakestocklocationid"
-$$;
-
--- Silos/StocktakeStockLocation_StockLocationList
-CREATE TYPE dbo."usp_getstocktakestocklocation_stocklocationlist_row" AS ("completedbyuserinitials" text, "completeddatetime" timestamp, "expectedcount" integer, "isnotcomplete" boolean, "missingcount" integer, "originalcount" integer, "pendingcount" integer, "stocklocationid" integer, "stocktakeid" integer, "stocktakestatusname" text, "stocktakestocklocationid" integer, "trafficlightid" integer, "unexpectedcount" integer, "expectedindifferenthucount" integer, "expectedinunexpectedhucount" integer, "missingfromunexpectedhucount" integer, "missinginmissinghucount" integer, "pendinginunexpectedhucount" integer, "pendinginpendinghucount" integer);
-CREATE FUNCTION dbo."usp_getstocktakestocklocation_stocklocationlist"("stocktakeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getstocktakestocklocation_stocklocationlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."completedbyuserinitials",
-           t."completeddatetime",
-           t."expectedcount",
-           t."isnotcomplete",
-           t."missingcount",
-           t."originalcount",
-           t."pendingcount",
-           t."stocklocationid",
-           t."stocktakeid",
-           t."stocktakestatusname",
-           t."stocktakestocklocationid",
-           t."trafficlightid",
-           t."unexpectedcount",
-           t."expectedindifferenthucount",
-           t."expectedinunexpectedhucount",
-           t."missingfromunexpectedhucount",
-           t."missinginmissinghucount",
-           t."pendinginunexpectedhucount",
-           t."pendinginpendinghucount"
-    FROM dbo."stocktakestocklocation" t
-    WHERE ($1 IS NULL OR t."stocktakeid" = $1)
-    ORDER BY t."stocktakestocklocationid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- StocktakeType

@@ -198,7 +198,7 @@ BEGIN
         UPDATE dbo.stocktakeitem s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
     END IF;
     UPDATE dbo.stocktakestocklocation x SET iscomplete = true, isnotcomplete = false, isnotcompleteorcancelled = false, ynanswerid = $2,
-        completeddatetime = localtimestamp
+        completeddatetime = localtimestamp, completedbyuserinitials = dbo.fn_CurrentUserInitials()
     WHERE x.stocktakestocklocationid = $1;
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
 END $$;
