@@ -86,9 +86,11 @@ Public Class ConveyorTests
     Assert.Contains("""conveyorModeName"": ""Check In""", CStr(fields.ConveyorModeResponseTextBox.Value))
 
     ' A check-in puts the asset on the conveyor, on that pallet and its order, and is listed with its lane among the API calls;
-    ' the order's expected line keeps the asset type the call does not send.
+    ' the order's expected line keeps the asset type and contract the call does not send and gives them to the asset, which is
+    ' Checked In and goes to the All Other Owners lane (3) by the owner its line's totals give it.
     Dim serial = "CNV" & Guid.NewGuid().ToString("N").Substring(0, 8)
-    RunSql(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, AssetTypeID) VALUES (@p0, @p1, 1)", order, serial)
+    Dim contract = RunSql(_db, "INSERT INTO dbo.ServiceContract (ServiceContractName) VALUES (@p0) RETURNING ServiceContractID", serial)
+    RunSql(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, AssetTypeID, ServiceContractID) VALUES (@p0, @p1, 1, @p2)", order, serial, contract)
     logic.AssetCheckIn_ClearButton_Click(Nothing, Nothing)
     fields.AssetSerialNoTextBox.Value = serial
     logic.AssetCheckIn_PostButton_Click(Nothing, Nothing)
@@ -99,6 +101,22 @@ Public Class ConveyorTests
     Assert.Equal(pallet, onConveyor.Field(Of String)("DeliveryPalletStockLocationName"))
     Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("ConsignmentClientName"))
     Assert.Equal(1, CInt(RunSql(_db, "SELECT AssetTypeID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial)))
+    Assert.Equal("1 9 " & CStr(contract), CStr(RunSql(_db, "SELECT AssetTypeID || ' ' || AssetStatusID || ' ' || ServiceContractID FROM dbo.Asset WHERE AssetSerialNo = @p0", serial)))
+    Assert.Equal("3", checkIn.Field(Of String)("LaneNo"))
+
+    ' Conveyor Settings refuse a delivery pallet that does not exist; one that has gone since is refused at check-in, with no line made.
+    Dim saved = _dal.Config_ConveyorModeID.Execute(Enums.ConveyorMode.CheckIn, "D99999999")
+    Assert.False(saved.Success)
+    Assert.Contains("Delivery Pallet 'D99999999' does not exist", saved.UserErrorMessage)
+    RunSql(_db, "UPDATE dbo.Config SET DeliveryPalletStockLocationName = 'D99999999'")
+    Assert.False(WebServiceHelper.ExpireAllCache().IsCriticalError)
+    logic.AssetCheckIn_ClearButton_Click(Nothing, Nothing)
+    fields.AssetSerialNoTextBox.Value = serial & "P"
+    logic.AssetCheckIn_PostButton_Click(Nothing, Nothing)
+    Shows(red, fields.AssetCheckInResponseTextBox)
+    Assert.Contains("Delivery Pallet D99999999 does not exist", CStr(fields.AssetCheckInResponseTextBox.Value))
+    Assert.Equal(0L, CLng(RunSql(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial & "P")))
+    Assert.True(_dal.Config_ConveyorModeID.Execute(Enums.ConveyorMode.CheckIn, pallet).Success)
 
     ' Re-sorting in check-in mode, or an unknown serial number, gets the service's refusal.
     logic.ConveyorLane_ByAssetSerialNo_ClearButton_Click(Nothing, Nothing)
@@ -157,6 +175,11 @@ Public Class ConveyorTests
     Dim offered = _dal.ConveyorOutput_StockCageStockLocationName.Get(Enums.ConveyorMode.StocktakeReSort).Data.AsEnumerable().Single(Function(r) r.Field(Of Integer)("StockCageStockLocationID") = cageId)
     Assert.Equal(place, offered.Field(Of Integer?)("StocktakeStockLocationID"))
     Assert.True(_dal.Config_ConveyorModeID.Execute(Enums.ConveyorMode.StocktakeReSort, StocktakeReSortStocktakeStockLocationID:=place).Success)
+    ' The settings read back (Main Details after Save) name the stocktake and cage of that place.
+    Dim settings = _dal.Config_ConveyorMode.Get().Data.Rows(0)
+    Assert.Equal("ST" & stocktake, settings.Field(Of String)(GALROREN.Common.DAL.Silos.Config_ConveyorMode.Fields.STOCKTAKERESORTSTOCKTAKEREF))
+    Assert.Equal(stocktake, settings.Field(Of Integer)(GALROREN.Common.DAL.Silos.Config_ConveyorMode.Fields.STOCKTAKERESORTSTOCKTAKEID))
+    Assert.Equal(cage, settings.Field(Of String)(GALROREN.Common.DAL.Silos.Config_ConveyorMode.Fields.STOCKTAKERESORTSTOCKCAGESTOCKLOCATIONNAME))
     Assert.False(WebServiceHelper.ExpireAllCache().IsCriticalError)
     Dim harness As New Harness.Configuration()
     harness.Initialise(New Harness.SpawnParameters())

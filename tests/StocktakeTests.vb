@@ -117,6 +117,54 @@ Public Class StocktakeTests
     Assert.Contains(rack, places.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StockLocation_StockLocationList.Fields.STOCKLOCATIONNAME)))
   End Sub
 
+  ''' <summary>Stocktakes' filters: the ref typed, the stocktake dates and the status each narrow the list.</summary>
+  <Fact>
+  Public Sub StocktakesListFiltersByRefDateAndStatus()
+    Dim open = CInt(_dal.StockTake.Save(1, Nothing, 3, Nothing).ReturnValue)
+    Dim cancelled = CInt(_dal.StockTake.Save(1, Nothing, 3, Nothing).ReturnValue)
+    Assert.True(_dal.Stocktake_Cancel.Execute(cancelled).Success)
+    _dal.ExpireAllCache()
+    Dim ids = Function(list As DataTable) list.AsEnumerable().Select(Function(r) r.Field(Of Integer)(Silos.Stocktake_List.Fields.STOCKTAKEID)).Where(Function(id) id = open OrElse id = cancelled).ToArray()
+    Assert.Equal({cancelled}, ids(_dal.Stocktake_List.Get(StocktakeRef:="st" & cancelled).Data))
+    Assert.Equal({open, cancelled}, ids(_dal.Stocktake_List.Get(DateFrom:=Date.Today, DateTo:=Date.Today).Data))
+    Assert.Empty(ids(_dal.Stocktake_List.Get(DateFrom:=Date.Today.AddDays(1)).Data))
+    Assert.Empty(ids(_dal.Stocktake_List.Get(DateTo:=Date.Today.AddDays(-1)).Data))
+    Assert.Equal({cancelled}, ids(_dal.Stocktake_List.Get(StocktakeStatusID:=3).Data))
+  End Sub
+
+  ''' <summary>
+  ''' A With Resort stocktake: Add Stocktake Asset's search gives a cage's pending asset Expected and another asset Unexpected
+  ''' (so a re-sort cage can be given), the Conveyor Settings' drop-down offers the open place, Stocktake Details shows its
+  ''' handling unit and asset audit texts and the asset filter the asset statuses, and a completed place says who completed it.
+  ''' </summary>
+  <Fact>
+  Public Sub WithResortStocktakeSearchStatusesCountsAndPlaces()
+    Dim serial = "RES-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim cage = CagedAsset(serial)
+    CagedAsset(serial & "-B")
+    Dim stocktake = CInt(_dal.StockTake.Save(1, Nothing, 2, Nothing).ReturnValue)
+    Dim place = CInt(_dal.StocktakeStockLocation_StockCage.Save(stocktake, Nothing, cage).ReturnValue)
+    For Each scan In {(serial, 1), (serial & "-B", 2)}
+      Dim found = _dal.Asset_StockTakeSearch.Get(place, scan.Item1).Data.Rows(0)
+      Assert.Equal(scan.Item2, found.Field(Of Integer?)(Silos.Asset_StockTakeSearch.Fields.STOCKTAKEITEMSTATUSID))
+      Assert.Equal(place, found.Field(Of Integer?)(Silos.Asset_StockTakeSearch.Fields.STOCKTAKESTOCKLOCATIONID))
+    Next
+    Dim offered = Function() _dal.StocktakeStockLocation_SimpleList.Get(Nothing, Nothing, False, True, True).Data.AsEnumerable().Any(Function(r) r.Field(Of Integer)(Silos.StocktakeStockLocation_SimpleList.Fields.STOCKTAKESTOCKLOCATIONID) = place)
+    Assert.True(offered())
+    Dim details = _dal.StockTake.Get(stocktake).Data.Rows(0)
+    Assert.Equal("0 of 1", details.Field(Of String)(Silos.StockTake.Fields.PENDINGINPENDINGHUTEXT))
+    Assert.Equal("0 of 1", details.Field(Of String)(Silos.StockTake.Fields.FOUNDINASSETAUDITTEXT))
+    Dim statuses = _dal.StocktakeItemStatus.Get(Nothing, True, True, False).Data.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StocktakeItemStatus.Fields.STOCKTAKEITEMSTATUSNAME)).ToList()
+    Assert.Contains("Pending In Asset Audit", statuses)
+    Assert.DoesNotContain("Pending In Pending HU", statuses)
+    Assert.DoesNotContain("Duplicate", statuses)
+
+    Assert.True(_dal.StocktakeStockLocation_Complete.Execute(place, 5).Success)
+    _dal.ExpireAllCache()
+    Assert.False(offered())
+    Assert.False(String.IsNullOrEmpty(_dal.StocktakeStockLocation_StockLocationList.Get(stocktake).Data.Rows(0).Field(Of String)(Silos.StocktakeStockLocation_StockLocationList.Fields.COMPLETEDBYUSERINITIALS)))
+  End Sub
+
   Private Function OpenScreen(Of TFields)(configuration As Type, spawn As RalnoRo.WinForms.Interfaces.ISpawnParameters) As TFields
     Return Ui.OpenScreen(Of TFields)(_form, Sub() App.MainForm.OpenScreen(configuration, spawn, False))
   End Function

@@ -162,7 +162,7 @@ RETURNS SETOF dbo."usp_getstocktakeasset_row" LANGUAGE sql STABLE AS $$
            (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = a."returnreasonid"),
            coalesce(k."locationid", a."locationid"), a."dispatchorderavailabletoprocessbyuid", a."dispatchorderid",
            (SELECT coalesce(x."dispatchorderno", x."dispatchorderid") FROM dbo."dispatchorder" x WHERE x."dispatchorderid" = a."dispatchorderid"),
-           coalesce(a."isallinvalidasset", false), k."stocktaketypeid" = 5, coalesce(y."isgasregulator", false)
+           coalesce(a."isallinvalidasset", false), coalesce(k."stocktaketypeid" = 5, false), coalesce(y."isgasregulator", false)
     FROM dbo."stocktakeasset" t
     LEFT JOIN dbo."asset" a ON a."assetid" = t."assetid"
     LEFT JOIN dbo."assettype" y ON y."assettypeid" = coalesce(t."assettypeid", a."assettypeid")
@@ -248,8 +248,8 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_simplelist_row" LANGUAGE sql ST
     SELECT * FROM (
         SELECT t."stocklocationname", t."stocktakestocklocationid", coalesce(t."iscomplete", false), t."stocktakeid",
                coalesce(c."isinternal", t."isinternal", false) AS isinternal,
-               NOT coalesce(t."iscomplete", false) AND k."stocktakestatusid" = 1 AS isnotcompleteorcancelled,
-               k."stocktaketypeid" = 2 AS isstockcageassetwithresort
+               NOT coalesce(t."iscomplete", false) AND coalesce(k."stocktakestatusid" = 1, false) AS isnotcompleteorcancelled,
+               coalesce(k."stocktaketypeid" = 2, false) AS isstockcageassetwithresort
         FROM dbo."stocktakestocklocation" t
         JOIN dbo."stocktake" k ON k."stocktakeid" = t."stocktakeid"
         LEFT JOIN dbo."stocklocation" c ON c."stocklocationid" = t."stocklocationid"
