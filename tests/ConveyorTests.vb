@@ -104,6 +104,13 @@ Public Class ConveyorTests
     Assert.Equal("1 9 " & CStr(contract), CStr(RunSql(_db, "SELECT AssetTypeID || ' ' || AssetStatusID || ' ' || ServiceContractID FROM dbo.Asset WHERE AssetSerialNo = @p0", serial)))
     Assert.Equal("3", checkIn.Field(Of String)("LaneNo"))
 
+    ' Record Work and Move from Conveyor puts it in a cage: Conveyor CI Movements lists the move from its lane among the user's.
+    Dim moved = _dal.SalesOrderLine_StockLayerStockLocationID.Execute(onConveyor.Field(Of Integer)("SalesOrderLineID"), OrdersData.NewCage(_db), "1")
+    Assert.True(moved.Success, moved.ErrorMessage)
+    Dim fromConveyor = _dal.Movement_CheckInMovedFromConveyorList.Get(True, False).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
+    Assert.Equal("Lane 3", fromConveyor.Field(Of String)("FromStockLocationName"))
+    Assert.DoesNotContain("Check In", _dal.ConveyorMode.Get(Nothing, True).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("ModeName")))
+
     ' Conveyor Settings refuse a delivery pallet that does not exist; one that has gone since is refused at check-in, with no line made.
     Dim saved = _dal.Config_ConveyorModeID.Execute(Enums.ConveyorMode.CheckIn, "D99999999")
     Assert.False(saved.Success)

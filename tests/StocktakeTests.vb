@@ -125,11 +125,11 @@ Public Class StocktakeTests
     Assert.True(_dal.Stocktake_Cancel.Execute(cancelled).Success)
     _dal.ExpireAllCache()
     Dim ids = Function(list As DataTable) list.AsEnumerable().Select(Function(r) r.Field(Of Integer)(Silos.Stocktake_List.Fields.STOCKTAKEID)).Where(Function(id) id = open OrElse id = cancelled).ToArray()
+    Assert.Equal({cancelled}, ids(_dal.Stocktake_List.Get(StocktakeStatusID:=3).Data))
     Assert.Equal({cancelled}, ids(_dal.Stocktake_List.Get(StocktakeRef:="st" & cancelled).Data))
     Assert.Equal({open, cancelled}, ids(_dal.Stocktake_List.Get(DateFrom:=Date.Today, DateTo:=Date.Today).Data))
     Assert.Empty(ids(_dal.Stocktake_List.Get(DateFrom:=Date.Today.AddDays(1)).Data))
     Assert.Empty(ids(_dal.Stocktake_List.Get(DateTo:=Date.Today.AddDays(-1)).Data))
-    Assert.Equal({cancelled}, ids(_dal.Stocktake_List.Get(StocktakeStatusID:=3).Data))
   End Sub
 
   ''' <summary>

@@ -115,7 +115,7 @@ RETURNS SETOF dbo."usp_getstocktake_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."stocktakeid"
 $$;
 
--- Stocktakes: by location, type, client, status, the ref typed (part of it) and the stocktake date (the day of Date To included).
+-- Stocktakes: by location, type, client, status, the ref typed (in any case) and the stocktake date (the day of Date To included).
 CREATE TYPE dbo."usp_getstocktake_list_row" AS ("locationid" integer, "locationname" text, "stocktakeid" integer, "stocktakeref" text, "stocktaketypeid" integer, "stocktaketypename" text, "stocktakedate" date, "consignmentclientid" integer, "consignmentclientname" text, "stocktakestatusid" integer, "stocktakestatusname" text, "trafficlightid" integer);
 CREATE FUNCTION dbo."usp_getstocktake_list"("locationid" integer DEFAULT NULL, "stocktakeref" text DEFAULT NULL, "stocktaketypeid" integer DEFAULT NULL, "datefrom" date DEFAULT NULL, "dateto" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocktakestatusid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocktake_list_row" LANGUAGE sql STABLE AS $$
@@ -130,7 +130,7 @@ RETURNS SETOF dbo."usp_getstocktake_list_row" LANGUAGE sql STABLE AS $$
            t."trafficlightid"
     FROM dbo."stocktake" t
     WHERE ($1 IS NULL OR t."locationid" = $1)
-      AND (nullif(btrim($2), '') IS NULL OR upper(t."stocktakeref") LIKE '%' || upper(btrim($2)) || '%')
+      AND (nullif(btrim($2), '') IS NULL OR upper(t."stocktakeref") = upper(btrim($2)))
       AND ($3 IS NULL OR t."stocktaketypeid" = $3)
       AND ($4 IS NULL OR t."stocktakedate" >= $4) AND ($5 IS NULL OR t."stocktakedate" <= $5)
       AND ($6 IS NULL OR t."consignmentclientid" = $6)
