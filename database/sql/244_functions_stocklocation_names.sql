@@ -404,8 +404,10 @@ RETURNS SETOF dbo."usp_getstocktakeasset_fulllist_row" LANGUAGE sql STABLE AS $$
            t."stocktakeitemstatusid",
            t."filerefid",
            t."hasfilerefid",
-           t."compositeownerclientname",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
+           coalesce(t."compositeownerclientname", (SELECT x."clientname" FROM dbo."asset" a JOIN dbo."client" x
+                ON x."clientid" = coalesce(a."compositeownerclientid", a."ownerclientid") WHERE a."assetid" = t."assetid")), -- its asset's owner and contract
+           (SELECT x."servicecontractname" FROM dbo."servicecontract" x
+            WHERE x."servicecontractid" = coalesce(t."servicecontractid", (SELECT a."servicecontractid" FROM dbo."asset" a WHERE a."assetid" = t."assetid"))),
            t."stocklocationid",
            (SELECT x."stocklocationname" FROM dbo."stocktakestocklocation" x WHERE x."stocktakestocklocationid" = t."stocktakestocklocationid"),
            t."dispatchorderno",
