@@ -18,13 +18,13 @@ Public Class DispatchTests
   End Sub
 
   ''' <summary>A dispatch order of the order's client with its address, as Dispatch Order Details saves it.</summary>
-  Private Function NewDispatchOrder(dal As AppDBService, clientId As Integer) As Integer
+  Private Function NewDispatchOrder(dal As AppDBService, clientId As Integer, Optional isSpecifiedSerialNo As Boolean = True, Optional typeId As Integer? = Nothing) As Integer
     Dim addressId = CInt(dal.Address.Save("9 Quay Street", Nothing, Nothing, Nothing, Nothing, "HU2 2BB", "Hull").ReturnValue)
     Scalar(_db, "UPDATE dbo.Client SET MainAddressID = @p0 WHERE ClientID = @p1", addressId, clientId)
     ' The address drop-down offers the dispatch-to client's address by its short text.
     Dim offered = dal.Address_ByDispatchOrderID.Get(clientId, Nothing).Data.Rows(0)
     Assert.Equal("9 Quay Street, Hull, HU2 2BB", offered.Field(Of String)("ShortAddressText"))
-    Dim saved = dal.DispatchOrder.Save("PO-1", clientId, Nothing, Nothing, clientId, Nothing, addressId, True, 1, False, Nothing)
+    Dim saved = dal.DispatchOrder.Save("PO-1", clientId, Nothing, typeId, clientId, Nothing, addressId, isSpecifiedSerialNo, 1, False, Nothing)
     Assert.True(saved.Success, saved.ErrorMessage)
     Assert.True(dal.DispatchOrder_CalcTotals.Execute(CInt(saved.ReturnValue)).Success)
     Return CInt(saved.ReturnValue)
@@ -119,6 +119,106 @@ Public Class DispatchTests
   End Sub
 
   ''' <summary>
+  ''' Dispatch Approval refuses more assets than an asset line's Remaining (issue 47.3): each line counts the order's assets
+  ''' of its type against its Max Assets, the order sums its lines' Max Assets (no line hides Dispatch Approval), the
+  ''' line records who saved it, and the stocktake editor's IsUpdated counts the order's totals again.
+  ''' </summary>
+  <Fact>
+  Public Sub AssetLinesCountTheOrdersAssetsAgainstTheirMaxAssets()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Dispatch max " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), "DMX-1-" & order.SalesOrderID, "DMX-2-" & order.SalesOrderID)
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET AssetTypeID = 1 WHERE SalesOrderID = @p0", order.SalesOrderID)
+    Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID, False)
+    Assert.Equal(0, dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of Integer?)("MaxAssetCount"))
+    Assert.True(dal.DispatchOrderAssetType.Save(Nothing, 1, Nothing, dispatchOrderId, 1).Success)
+    Assert.True(dal.DispatchOrderAssetType.Save(Nothing, 2, Nothing, dispatchOrderId, 3).Success)
+    Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", "DMX-1-" & order.SalesOrderID))
+    Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
+    dal.ExpireAllCache()
+
+    Dim lines = dal.DispatchOrderAssetType_List.Get(dispatchOrderId).Data.AsEnumerable().Select(
+      Function(r) (r.Field(Of Integer)("AssetTypeID"), r.Field(Of Integer?)("TotalAssetCount"), r.Field(Of Integer?)("DispatchApprovedAssetCount"),
+                   r.Field(Of Integer?)("RemainingAssetCount"), r.Field(Of Boolean?)("HasRemainingAsset"), r.Field(Of Boolean?)("HasSalesOrderLine"))).ToList()
+    Assert.Equal({(1, CType(1, Integer?), CType(1, Integer?), CType(0, Integer?), CType(False, Boolean?), CType(True, Boolean?)),
+                  (2, CType(0, Integer?), CType(0, Integer?), CType(3, Integer?), CType(True, Boolean?), CType(False, Boolean?))}, lines)
+    Assert.All(dal.DispatchOrderAssetType_List.Get(dispatchOrderId).Data.AsEnumerable(), Sub(r) Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), r.Field(Of String)("LastUpdatedText")))
+    Assert.Equal(4, dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of Integer?)("MaxAssetCount"))
+
+    ' A stocktake re-sort put the second asset on the order; the editor's save tells the order.
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET DispatchOrderID = @p0, DispatchApprovedStatusID = 1 WHERE AssetSerialNo = @p1", dispatchOrderId, "DMX-2-" & order.SalesOrderID)
+    Assert.True(dal.DispatchOrder_IsUpdated.Execute(dispatchOrderId).Success)
+    dal.ExpireAllCache()
+    Assert.Equal(2, dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of Integer)("TotalAssetCount"))
+  End Sub
+
+  ''' <summary>
+  ''' Dispatch Load Details: Dispatch walks only the load's own orders (a Single order is completed with the load), its
+  ''' filters offer only its orders' dispatch-to clients, its orders grid row records who saved it and the load who added
+  ''' it; the order drop-downs keep open orders (and, for a load, its own) and the load drop-downs open loads.
+  ''' </summary>
+  <Fact>
+  Public Sub DispatchLoadWalksOnlyItsOwnOrders()
+    Dim dal = OpenDataLayer(_db)
+    Dim mine = NewOrder(_db, "Dispatch load mine " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim other = NewOrder(_db, "Dispatch load other " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim singleOrder = NewDispatchOrder(dal, mine.ClientID, typeId:=1), repeatOrder = NewDispatchOrder(dal, other.ClientID, typeId:=2)
+    Dim load = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDE", Nothing, False).ReturnValue)
+    Dim otherLoad = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "CD34 EFG", Nothing, False).ReturnValue)
+    Assert.True(dal.DispatchLoadOrder.Save(load, Nothing, singleOrder, 25D).Success)
+    Assert.True(dal.DispatchLoadOrder.Save(otherLoad, Nothing, repeatOrder, Nothing).Success)
+
+    Dim walked = dal.DispatchOrder_ByDispatchLoadID.Get(load).Data.AsEnumerable().Select(Function(r) (r.Field(Of Integer)("DispatchOrderID"), r.Field(Of Boolean)("IsSingle"))).ToList()
+    Assert.Equal({(singleOrder, True)}, walked)
+    Assert.Equal({mine.ClientID}, dal.Client_DispatchToClientByDispatchLoadID.Get(load).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("DispatchToClientID")))
+    Dim row = dal.DispatchLoadOrder.Get(load).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), row.Field(Of String)("LastUpdatedText"))
+    Assert.StartsWith("DL", row.Field(Of String)("DispatchLoadNoText"))
+    Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), dal.DispatchLoad.Get(load).Data.Rows(0).Field(Of String)("AddedText"))
+
+    Assert.True(dal.DispatchOrder_Complete.Execute(singleOrder, False).Success)
+    Assert.True(dal.DispatchLoad_Cancel.Execute(otherLoad).Success)
+    dal.ExpireAllCache()
+    Dim orders = Function(isAllOpen As Boolean, loadId As Integer?) dal.DispatchOrder_SimpleList.Get(Nothing, isAllOpen, loadId).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("DispatchOrderID")).ToList()
+    Assert.DoesNotContain(singleOrder, orders(True, Nothing))
+    Assert.Contains(repeatOrder, orders(True, Nothing))
+    Assert.Contains(singleOrder, orders(False, load))
+    Assert.DoesNotContain(singleOrder, orders(False, otherLoad))
+    Dim loads = dal.DispatchLoad_SimpleList.Get(True).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("DispatchLoadID")).ToList()
+    Assert.Contains(load, loads)
+    Assert.DoesNotContain(otherLoad, loads)
+  End Sub
+
+  ''' <summary>
+  ''' Dispatch Orders narrows by Dispatch Order No, the order dates, the status (-1 all open), Not Specified Serial No and
+  ''' orders on a load with a transport cost, and shows each order's Max Assets.
+  ''' </summary>
+  <Fact>
+  Public Sub DispatchOrderListAppliesEveryFilter()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Dispatch list " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim open = NewDispatchOrder(dal, order.ClientID), done = NewDispatchOrder(dal, order.ClientID, False)
+    Assert.True(dal.DispatchOrderAssetType.Save(Nothing, 1, Nothing, done, 5).Success)
+    Assert.True(dal.DispatchOrder_Complete.Execute(done, False).Success)
+    Dim load = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDE", Nothing, False).ReturnValue)
+    Assert.True(dal.DispatchLoadOrder.Save(load, Nothing, open, 40D).Success)
+    Dim no = CInt(Scalar(_db, "SELECT DispatchOrderNo FROM dbo.DispatchOrder WHERE DispatchOrderID = @p0", open))
+    Dim listed = Function(f As Func(Of GALROREN.Common.DAL.Silos.DispatchOrder_List.CacheItem)) As List(Of Integer)
+                   dal.ExpireAllCache()
+                   Return f().Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("DispatchOrderID")).ToList()
+                 End Function
+    Dim c = order.ClientID
+    Assert.Equal({open}, listed(Function() dal.DispatchOrder_List.Get(DispatchOrderNo:=no, ConsignmentClientID:=c)))
+    Assert.Equal({open}, listed(Function() dal.DispatchOrder_List.Get(ConsignmentClientID:=c, FilterDispatchOrderStatusID:=-1)))
+    Assert.Equal({done}, listed(Function() dal.DispatchOrder_List.Get(ConsignmentClientID:=c, FilterDispatchOrderStatusID:=2)))
+    Assert.Equal({done}, listed(Function() dal.DispatchOrder_List.Get(ConsignmentClientID:=c, IsNotSpecifiedSerialNo:=True)))
+    Assert.Equal({open}, listed(Function() dal.DispatchOrder_List.Get(ConsignmentClientID:=c, HasNonZeroTransportCostDispatchLoadOrder:=True)))
+    Assert.Empty(listed(Function() dal.DispatchOrder_List.Get(ConsignmentClientID:=c, OrderDateFrom:=Date.Today.AddDays(1))))
+    Assert.Equal({open, done}, listed(Function() dal.DispatchOrder_List.Get(ConsignmentClientID:=c, OrderDateFrom:=Date.Today, OrderDateTo:=Date.Today)))
+    Assert.Equal(5, dal.DispatchOrder_List.Get(ConsignmentClientID:=c).Data.AsEnumerable().Single(Function(r) r.Field(Of Integer)("DispatchOrderID") = done).Field(Of Integer?)("MaxAssetCount"))
+  End Sub
+
+  ''' <summary>
   ''' Picking by the pick dialog: the scanned asset of an order made available to pick goes on a new dispatch pallet,
   ''' which, closed, is offered to a dispatch load; put on the load and dispatched, the asset is Dispatched, the load
   ''' shows it and the pallet is Dispatched. An open pallet is not offered to a load.
@@ -168,6 +268,16 @@ Public Class DispatchTests
     Assert.False(shown.Field(Of Boolean)("IsAllOpen"))
     Assert.Equal(7, CInt(Scalar(_db, "SELECT AssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId)))
     Assert.Equal("Dispatched", dal.StockLocation_DispatchPallet.Get(palletId).Data.Rows(0).Field(Of String)("StockLocationStatusName"))
+    ' The pallet's, the load's and the order's asset tabs each list the asset, with its layer, order number and approver.
+    Dim onPallet = dal.Asset_DispatchPalletList.Get(Nothing, palletId).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal((serial, "1"), (onPallet.Field(Of String)("AssetSerialNo"), onPallet.Field(Of String)("DispatchLayerStockLocationNo")))
+    Assert.Empty(dal.Asset_DispatchPalletList.Get(Nothing, palletId + 1000).Data.Rows)
+    Dim onLoad = dal.SalesOrderLine_ByDispatchLoadID.Get(DispatchLoadID:=loadId).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(CInt(Scalar(_db, "SELECT DispatchOrderNo FROM dbo.DispatchOrder WHERE DispatchOrderID = @p0", dispatchOrderId)), onLoad.Field(Of Integer?)("DispatchOrderNo"))
+    Assert.Empty(dal.SalesOrderLine_ByDispatchLoadID.Get(DispatchLoadID:=loadId, DispatchToClientID:=-1).Data.Rows)
+    Assert.Empty(dal.SalesOrderLine_ByDispatchOrderID.Get(DispatchOrderID:=dispatchOrderId, DispatchApprovedStatusID:=1).Data.Rows)
+    Dim dispatched = dal.SalesOrderLine_ByDispatchOrderID.Get(DispatchOrderID:=dispatchOrderId, DispatchApprovedStatusID:=4).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(Scalar(_db, "SELECT UserInitials FROM dbo.DBUser WHERE DBUserID = (SELECT DispatchApprovedByUID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0)", lineId), dispatched.Field(Of String)("DispatchApprovedUserInitials"))
   End Sub
 
   ''' <summary>
@@ -184,6 +294,10 @@ Public Class DispatchTests
       Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
     Next
     Assert.True(dal.DispatchOrder_AvailableToProcess.Execute(dispatchOrderId, False).Success)
+    ' Stock Cages for Picking lists the order under its cage with its two assets.
+    Dim underCage = dal.DispatchOrderStockLocation_List.Get(StockCageStockLocationName:=cage).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal((dispatchOrderId, 2, CInt(cage.Substring(1))), (underCage.Field(Of Integer)("DispatchOrderID"), underCage.Field(Of Integer)("DispatchOrderAssetCount"), underCage.Field(Of Integer)("StockLocationID")))
+    Assert.Empty(dal.DispatchOrderStockLocation_List.Get(DispatchOrderPriorityID:=3, StockCageStockLocationName:=cage).Data.Rows)
     Dim palletId = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 2, Nothing, Nothing).ReturnValue)
 
     Dim picked = dal.SalesOrderLine_DispatchPalletStockLocationID.Execute(dispatchOrderId, "P" & palletId, Nothing, CInt(cage.Substring(1)))

@@ -176,32 +176,6 @@ BEGIN
     INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessAsset_DestroyAll', NULL, '@ConsignmentClientID=' || coalesce($1::text, 'NULL'));
 END $$;
 
--- Silos/Asset_DispatchPalletList
-CREATE TYPE dbo."usp_getasset_dispatchpalletlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "dispatchlayerstocklocationid" integer, "dispatchpalletstocklocationid" integer, "modelgroupname" text, "ownerclientname" text, "salesorderno" integer, "servicecontractname" text, "dispatchapprovedstatusname" text, "criticalfailurecategoryname" text, "dispatchlayerstocklocationno" text, "dispatchorderno" integer, "trafficlightid" integer, "assetstatusname" text, "returnreasonname" text);
-CREATE FUNCTION dbo."usp_getasset_dispatchpalletlist"("dispatchlayerstocklocationid" integer DEFAULT NULL, "dispatchpalletstocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getasset_dispatchpalletlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatchlayerstocklocationid",
-           t."dispatchpalletstocklocationid",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."salesorderno",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."dispatchapprovedstatusname",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."dispatchlayerstocklocationno",
-           t."dispatchorderno",
-           t."trafficlightid",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
-    FROM dbo."asset" t
-    ORDER BY t."assetid"
-$$;
-
 
 -- Silos/Asset_FindAndReplace
 CREATE FUNCTION dbo."usp_processasset_findandreplace"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "newassetmodelid" integer DEFAULT NULL, "newassettypeid" integer DEFAULT NULL, "newbadgeclientid" integer DEFAULT NULL, "newmanufacturerid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL)
@@ -831,17 +805,6 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     DELETE FROM dbo."client" t WHERE t."clientid" = $1;
 END $$;
-
--- Silos/Client_DispatchToClientByDispatchLoadID
-CREATE TYPE dbo."usp_getclient_dispatchtoclientbydispatchloadid_row" AS ("dispatchloadid" integer, "dispatchtoclientid" integer, "dispatchtoclientname" text);
-CREATE FUNCTION dbo."usp_getclient_dispatchtoclientbydispatchloadid"("dispatchloadid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclient_dispatchtoclientbydispatchloadid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchloadid",
-           t."dispatchtoclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid")
-    FROM dbo."client" t
-    ORDER BY t."clientid"
-$$;
 
 -- Silos/Client_MergeDuplicate
 CREATE FUNCTION dbo."usp_processclient_mergeduplicate"(INOUT "clientid" integer DEFAULT NULL, "newclientid" integer DEFAULT NULL)
@@ -2411,42 +2374,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/DestructionCertificate
-CREATE TYPE dbo."usp_getdestructioncertificate_row" AS ("assetqty" integer, "assettypename" text, "certificateno" integer, "certificatenotext" text, "consignmentclientmainphoneno" text, "consignmentclientname" text, "destroyeddate" date, "destructioncertificateid" integer, "documentcontroltext" text, "ewccode" text, "signatureimage" bytea, "weeecontactname" text, "weeecontactposition" text, "weight" numeric, "consignmentclientfulladdress" text, "signedtext" text, "signedbyuserdisplayname" text, "weighttext" text, "issigned" boolean, "assetfilerefid" integer, "certificatefilerefid" integer, "certificatefilenameprefix" text, "isunsigned" boolean, "destructioncertificatestatusname" text, "trafficlightid" integer, "isweee" boolean, "permitno" text);
-CREATE FUNCTION dbo."usp_getdestructioncertificate"("destructioncertificateid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdestructioncertificate_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetqty",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."certificateno",
-           t."certificatenotext",
-           t."consignmentclientmainphoneno",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."destroyeddate",
-           t."destructioncertificateid",
-           t."documentcontroltext",
-           t."ewccode",
-           t."signatureimage",
-           t."weeecontactname",
-           t."weeecontactposition",
-           t."weight",
-           t."consignmentclientfulladdress",
-           t."signedtext",
-           t."signedbyuserdisplayname",
-           t."weighttext",
-           t."issigned",
-           t."assetfilerefid",
-           t."certificatefilerefid",
-           t."certificatefilenameprefix",
-           t."isunsigned",
-           (SELECT x."destructioncertificatestatusname" FROM dbo."destructioncertificatestatus" x WHERE x."destructioncertificatestatusid" = t."destructioncertificatestatusid"),
-           t."trafficlightid",
-           t."isweee",
-           t."permitno"
-    FROM dbo."destructioncertificate" t
-    WHERE ($1 IS NULL OR t."destructioncertificateid" = $1)
-    ORDER BY t."destructioncertificateid"
-$$;
-
--- Silos/DestructionCertificate
 CREATE FUNCTION dbo."usp_savedestructioncertificate"(INOUT "destructioncertificateid" integer DEFAULT NULL, "weight" numeric DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -2532,48 +2459,9 @@ $$;
 -- DispatchLoad
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/DispatchLoad_SimpleList
-CREATE TYPE dbo."usp_getdispatchload_simplelist_row" AS ("dispatchloadid" integer, "dispatchloadnotext" text, "isallopen" boolean);
-CREATE FUNCTION dbo."usp_getdispatchload_simplelist"("isallopen" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchload_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchloadid",
-           t."dispatchloadnotext",
-           t."isallopen"
-    FROM dbo."dispatchload" t
-    ORDER BY t."dispatchloadid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- DispatchLoadOrder
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/DispatchLoadOrder
-CREATE TYPE dbo."usp_getdispatchloadorder_row" AS ("dispatchloadid" integer, "dispatchloadorderid" integer, "dispatchorderid" integer, "lastupdatedtext" text, "transportcost" numeric, "dispatchloadnotext" text);
-CREATE FUNCTION dbo."usp_getdispatchloadorder"("dispatchloadid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchloadorder_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchloadid",
-           t."dispatchloadorderid",
-           t."dispatchorderid",
-           t."lastupdatedtext",
-           t."transportcost",
-           t."dispatchloadnotext"
-    FROM dbo."dispatchloadorder" t
-    WHERE ($1 IS NULL OR t."dispatchloadid" = $1)
-      AND ($2 IS NULL OR t."dispatchorderid" = $2)
-    ORDER BY t."dispatchloadorderid"
-$$;
-
--- Silos/DispatchLoadOrder
-CREATE FUNCTION dbo."usp_savedispatchloadorder"("dispatchloadid" integer DEFAULT NULL, INOUT "dispatchloadorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "transportcost" numeric DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."dispatchloadorder" AS t ("dispatchloadid", "dispatchorderid", "transportcost") VALUES ($1, $3, $4) RETURNING t."dispatchloadorderid" INTO "usp_savedispatchloadorder"."dispatchloadorderid";
-    ELSE
-        UPDATE dbo."dispatchloadorder" AS t SET "dispatchloadid" = $1, "dispatchorderid" = $3, "transportcost" = $4 WHERE t."dispatchloadorderid" = $2;
-    END IF;
-END $$;
 
 -- Silos/DispatchLoadOrder
 CREATE FUNCTION dbo."usp_deletedispatchloadorder"("dispatchloadorderid" integer DEFAULT NULL)
@@ -2602,71 +2490,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/DispatchOrder
-CREATE TYPE dbo."usp_getdispatchorder_row" AS ("clientporef" text, "dispatchorderid" integer, "dispatchtoclientid" integer, "orderdatetime" timestamp, "dispatchordertypeid" integer, "notes" text, "consignmentclientid" integer, "dispatchorderno" integer, "dispatchorderstatusname" text, "trafficlightid" integer, "iscancelled" boolean, "dispatchordernotext" text, "dispatchtoaddressid" integer, "dispatchtofulladdress" text, "consignmentclientname" text, "dispatchtoclientname" text, "dispatchorderfilecount" integer, "issingle" boolean, "subtitletext" text, "lastdispatcheddatetime" timestamp, "totalassetcount" integer, "dispatchapprovedassetcount" integer, "dispatchedassetcount" integer, "dispatchorderimport_invalidcount" integer, "dispatchorderimport_validcount" integer, "hasdispatchorderimport" boolean, "hasinvalidimport" boolean, "hasnodispatchorderimport" boolean, "hasvalidimport" boolean, "isspecifiedserialno" boolean, "stocklocation_dispatchpalletcount" integer, "stocklocation_stockcagecount" integer, "isavailabletoprocess" boolean, "isnotavailabletoprocess" boolean, "dispatchorderpriorityid" integer, "pickedpercent" numeric, "chargeablemovementtext" text, "hasmovement" boolean, "hasactivedispatchpallet" boolean, "availabletoprocesstext" text, "maxassetcount" integer, "dispatchorderfullname" text, "dispatchloadordercount" integer, "isrepatriation" boolean, "ownerclientid" integer, "ismixedrepatstockcage" boolean, "pickingcompletedate" date, "hasnoundodispatchapprovalimport" boolean, "hasundodispatchapprovalimport" boolean, "hasundodispatchapprovalimport_invalidimport" boolean, "hasundodispatchapprovalimport_validimport" boolean, "undodispatchapprovalimport_invalidcount" integer, "undodispatchapprovalimport_validcount" integer, "iscomplete" boolean, "isnotcomplete" boolean, "completedtext" text);
-CREATE FUNCTION dbo."usp_getdispatchorder"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientporef",
-           t."dispatchorderid",
-           t."dispatchtoclientid",
-           t."orderdatetime",
-           t."dispatchordertypeid",
-           t."notes",
-           t."consignmentclientid",
-           t."dispatchorderno",
-           t."dispatchorderstatusname",
-           t."trafficlightid",
-           t."iscancelled",
-           t."dispatchordernotext",
-           t."dispatchtoaddressid",
-           t."dispatchtofulladdress",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
-           (SELECT count(*)::int FROM dbo."dispatchorderfile" x WHERE x."dispatchorderid" = t."dispatchorderid"),
-           t."issingle",
-           t."subtitletext",
-           t."lastdispatcheddatetime",
-           t."totalassetcount",
-           t."dispatchapprovedassetcount",
-           t."dispatchedassetcount",
-           t."dispatchorderimport_invalidcount",
-           t."dispatchorderimport_validcount",
-           t."hasdispatchorderimport",
-           t."hasinvalidimport",
-           t."hasnodispatchorderimport",
-           t."hasvalidimport",
-           t."isspecifiedserialno",
-           t."stocklocation_dispatchpalletcount",
-           t."stocklocation_stockcagecount",
-           t."isavailabletoprocess",
-           t."isnotavailabletoprocess",
-           t."dispatchorderpriorityid",
-           t."pickedpercent",
-           t."chargeablemovementtext",
-           t."hasmovement",
-           t."hasactivedispatchpallet",
-           t."availabletoprocesstext",
-           t."maxassetcount",
-           t."dispatchorderfullname",
-           (SELECT count(*)::int FROM dbo."dispatchloadorder" x WHERE x."dispatchorderid" = t."dispatchorderid"),
-           t."isrepatriation",
-           t."ownerclientid",
-           t."ismixedrepatstockcage",
-           t."pickingcompletedate",
-           t."hasnoundodispatchapprovalimport",
-           t."hasundodispatchapprovalimport",
-           t."hasundodispatchapprovalimport_invalidimport",
-           t."hasundodispatchapprovalimport_validimport",
-           t."undodispatchapprovalimport_invalidcount",
-           t."undodispatchapprovalimport_validcount",
-           t."iscomplete",
-           t."isnotcomplete",
-           t."completedtext"
-    FROM dbo."dispatchorder" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
-    ORDER BY t."dispatchorderid"
-$$;
-
--- Silos/DispatchOrder
 CREATE FUNCTION dbo."usp_savedispatchorder"("clientporef" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, INOUT "dispatchorderid" integer DEFAULT NULL, "dispatchordertypeid" integer DEFAULT NULL, "dispatchtoclientid" integer DEFAULT NULL, "notes" text DEFAULT NULL, "dispatchtoaddressid" integer DEFAULT NULL, "isspecifiedserialno" boolean DEFAULT NULL, "dispatchorderpriorityid" integer DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "ownerclientid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -2678,117 +2501,9 @@ BEGIN
     END IF;
 END $$;
 
--- Silos/DispatchOrder_ByDispatchLoadID
-CREATE TYPE dbo."usp_getdispatchorder_bydispatchloadid_row" AS ("dispatchorderid" integer, "isallassetsdispatched" boolean, "issingle" boolean, "dispatchloadid" integer, "dispatchorderfullname" text);
-CREATE FUNCTION dbo."usp_getdispatchorder_bydispatchloadid"("dispatchloadid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_bydispatchloadid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchorderid",
-           t."isallassetsdispatched",
-           t."issingle",
-           t."dispatchloadid",
-           t."dispatchorderfullname"
-    FROM dbo."dispatchorder" t
-    ORDER BY t."dispatchorderid"
-$$;
-
--- Silos/DispatchOrder_IsUpdated
-CREATE FUNCTION dbo."usp_processdispatchorder_isupdated"("dispatchorderid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo.ProcessLog (ProcName, KeyID, ParameterText) VALUES ('usp_ProcessDispatchOrder_IsUpdated', "usp_processdispatchorder_isupdated"."dispatchorderid", '@DispatchOrderID=' || coalesce($1::text, 'NULL'));
-END $$;
-
--- Silos/DispatchOrder_List
-CREATE TYPE dbo."usp_getdispatchorder_list_row" AS ("clientporef" text, "consignmentclientname" text, "dispatchorderid" integer, "dispatchorderno" integer, "dispatchordertypename" text, "dispatchtoclientid" integer, "dispatchtoclientname" text, "orderdatetime" timestamp, "trafficlightid" integer, "dispatchorderstatusname" text, "dispatchordertypeid" integer, "consignmentclientid" integer, "maxassetcount" integer, "filterdispatchorderstatusid" integer, "dispatchordernotext" text, "dispatchtofulladdress" text, "lastdispatcheddatetime" timestamp, "dispatchedassetcount" integer, "totalassetcount" integer, "isspecifiedserialno" boolean, "stocklocation_dispatchpalletcount" integer, "isnotspecifiedserialno" boolean, "dispatchorderpriorityid" integer, "priorityname" text, "availabletoprocessdatetime" timestamp, "isrepatriation" boolean, "ownerclientid" integer, "ownerclientname" text, "pickingcompletedate" date, "hasnonzerotransportcostdispatchloadorder" boolean);
-CREATE FUNCTION dbo."usp_getdispatchorder_list"("clientporef" text DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "dispatchtoclientid" integer DEFAULT NULL, "dispatchordertypeid" integer DEFAULT NULL, "orderdatefrom" date DEFAULT NULL, "orderdateto" date DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "filterdispatchorderstatusid" integer DEFAULT NULL, "isspecifiedserialno" boolean DEFAULT NULL, "isnotspecifiedserialno" boolean DEFAULT NULL, "dispatchorderpriorityid" integer DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "hasnonzerotransportcostdispatchloadorder" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientporef",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatchorderid",
-           t."dispatchorderno",
-           (SELECT x."dispatchordertypename" FROM dbo."dispatchordertype" x WHERE x."dispatchordertypeid" = t."dispatchordertypeid"),
-           t."dispatchtoclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
-           t."orderdatetime",
-           t."trafficlightid",
-           t."dispatchorderstatusname",
-           t."dispatchordertypeid",
-           t."consignmentclientid",
-           t."maxassetcount",
-           t."filterdispatchorderstatusid",
-           t."dispatchordernotext",
-           t."dispatchtofulladdress",
-           t."lastdispatcheddatetime",
-           t."dispatchedassetcount",
-           t."totalassetcount",
-           t."isspecifiedserialno",
-           t."stocklocation_dispatchpalletcount",
-           t."isnotspecifiedserialno",
-           t."dispatchorderpriorityid",
-           t."priorityname",
-           t."availabletoprocessdatetime",
-           t."isrepatriation",
-           t."ownerclientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."pickingcompletedate",
-           t."hasnonzerotransportcostdispatchloadorder"
-    FROM dbo."dispatchorder" t
-    WHERE ($1 IS NULL OR upper(t."clientporef") = upper($1))
-      AND ($3 IS NULL OR t."dispatchtoclientid" = $3)
-      AND ($4 IS NULL OR t."dispatchordertypeid" = $4)
-      AND ($7 IS NULL OR t."consignmentclientid" = $7)
-      AND (NOT coalesce($9, false) OR t."isspecifiedserialno")
-      AND ($11 IS NULL OR t."dispatchorderpriorityid" = $11)
-      AND (NOT coalesce($12, false) OR t."isrepatriation")
-      AND ($13 IS NULL OR t."ownerclientid" = $13)
-    ORDER BY t."dispatchorderid"
-$$;
-
--- Silos/DispatchOrder_SimpleList
-CREATE TYPE dbo."usp_getdispatchorder_simplelist_row" AS ("dispatchorderid" integer, "consignmentclientid" integer, "dispatchorderfullname" text, "isallopen" boolean, "dispatchloadid" integer);
-CREATE FUNCTION dbo."usp_getdispatchorder_simplelist"("consignmentclientid" integer DEFAULT NULL, "isallopen" boolean DEFAULT NULL, "dispatchloadid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorder_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchorderid",
-           t."consignmentclientid",
-           t."dispatchorderfullname",
-           t."isallopen",
-           t."dispatchloadid"
-    FROM dbo."dispatchorder" t
-    WHERE ($1 IS NULL OR t."consignmentclientid" = $1)
-    ORDER BY t."dispatchorderid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- DispatchOrderAssetType
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/DispatchOrderAssetType
-CREATE TYPE dbo."usp_getdispatchorderassettype_row" AS ("assettypeid" integer, "dispatchorderassettypeid" integer, "dispatchorderid" integer, "maxassetcount" integer, "assetmodelid" integer, "iscomplete" boolean);
-CREATE FUNCTION dbo."usp_getdispatchorderassettype"("dispatchorderassettypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorderassettype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           t."dispatchorderassettypeid",
-           t."dispatchorderid",
-           t."maxassetcount",
-           t."assetmodelid",
-           t."iscomplete"
-    FROM dbo."dispatchorderassettype" t
-    WHERE ($1 IS NULL OR t."dispatchorderassettypeid" = $1)
-    ORDER BY t."dispatchorderassettypeid"
-$$;
-
--- Silos/DispatchOrderAssetType
-CREATE FUNCTION dbo."usp_savedispatchorderassettype"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, INOUT "dispatchorderassettypeid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "maxassetcount" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."dispatchorderassettype" AS t ("assetmodelid", "assettypeid", "dispatchorderid", "maxassetcount") VALUES ($1, $2, $4, $5) RETURNING t."dispatchorderassettypeid" INTO "usp_savedispatchorderassettype"."dispatchorderassettypeid";
-    ELSE
-        UPDATE dbo."dispatchorderassettype" AS t SET "assetmodelid" = $1, "assettypeid" = $2, "dispatchorderid" = $4, "maxassetcount" = $5 WHERE t."dispatchorderassettypeid" = $3;
-    END IF;
-END $$;
 
 -- Silos/DispatchOrderAssetType
 CREATE FUNCTION dbo."usp_deletedispatchorderassettype"("dispatchorderassettypeid" integer DEFAULT NULL)
@@ -2798,61 +2513,9 @@ BEGIN
     DELETE FROM dbo."dispatchorderassettype" t WHERE t."dispatchorderassettypeid" = $1;
 END $$;
 
--- Silos/DispatchOrderAssetType_List
-CREATE TYPE dbo."usp_getdispatchorderassettype_list_row" AS ("assetmodelid" integer, "assetmodelname" text, "assettypeid" integer, "assettypename" text, "dispatchapprovedassetcount" integer, "dispatchedassetcount" integer, "dispatchorderassettypeid" integer, "dispatchorderid" integer, "hassalesorderline" boolean, "lastupdatedtext" text, "maxassetcount" integer, "remainingassetcount" integer, "totalassetcount" integer, "trafficlightid" integer, "onloadassetcount" integer, "onpalletassetcount" integer, "hasremainingasset" boolean);
-CREATE FUNCTION dbo."usp_getdispatchorderassettype_list"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorderassettype_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetmodelid",
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."dispatchapprovedassetcount",
-           t."dispatchedassetcount",
-           t."dispatchorderassettypeid",
-           t."dispatchorderid",
-           t."hassalesorderline",
-           t."lastupdatedtext",
-           t."maxassetcount",
-           t."remainingassetcount",
-           t."totalassetcount",
-           t."trafficlightid",
-           t."onloadassetcount",
-           t."onpalletassetcount",
-           t."hasremainingasset"
-    FROM dbo."dispatchorderassettype" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
-    ORDER BY t."dispatchorderassettypeid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- DispatchOrderFile
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/DispatchOrderFile
-CREATE TYPE dbo."usp_getdispatchorderfile_row" AS ("dispatchorderfileid" integer, "dispatchorderid" integer, "filerefid" integer, "lastupdatedtext" text, "filereffullname" text);
-CREATE FUNCTION dbo."usp_getdispatchorderfile"("dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorderfile_row" LANGUAGE sql STABLE AS $$
-    SELECT t."dispatchorderfileid",
-           t."dispatchorderid",
-           t."filerefid",
-           t."lastupdatedtext",
-           t."filereffullname"
-    FROM dbo."dispatchorderfile" t
-    WHERE ($1 IS NULL OR t."dispatchorderid" = $1)
-    ORDER BY t."dispatchorderfileid"
-$$;
-
--- Silos/DispatchOrderFile
-CREATE FUNCTION dbo."usp_savedispatchorderfile"(INOUT "dispatchorderfileid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "filerefid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."dispatchorderfile" AS t ("dispatchorderid", "filerefid") VALUES ($2, $3) RETURNING t."dispatchorderfileid" INTO "usp_savedispatchorderfile"."dispatchorderfileid";
-    ELSE
-        UPDATE dbo."dispatchorderfile" AS t SET "dispatchorderid" = $2, "filerefid" = $3 WHERE t."dispatchorderfileid" = $1;
-    END IF;
-END $$;
 
 -- Silos/DispatchOrderFile
 CREATE FUNCTION dbo."usp_deletedispatchorderfile"("dispatchorderfileid" integer DEFAULT NULL)
@@ -2897,27 +2560,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- DispatchOrderStockLocation
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/DispatchOrderStockLocation_List
-CREATE TYPE dbo."usp_getdispatchorderstocklocation_list_row" AS ("availabletoprocessdate" date, "consignmentclientname" text, "dispatchorderassetcount" integer, "dispatchorderid" integer, "dispatchordernotext" text, "dispatchorderpriorityid" integer, "handlingunitstocklocationname" text, "locationid" integer, "priorityname" text, "stockcagestocklocationname" text, "stocklocationid" integer, "stocklocationstocklocationid" integer, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getdispatchorderstocklocation_list"("dispatchorderpriorityid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "stocklocationstocklocationid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdispatchorderstocklocation_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."availabletoprocessdate",
-           t."consignmentclientname",
-           t."dispatchorderassetcount",
-           t."dispatchorderid",
-           t."dispatchordernotext",
-           t."dispatchorderpriorityid",
-           t."handlingunitstocklocationname",
-           t."locationid",
-           t."priorityname",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           t."stocklocationid",
-           t."stocklocationstocklocationid",
-           t."trafficlightid"
-    FROM dbo."dispatchorderstocklocation" t
-    ORDER BY t."dispatchorderstocklocationid"
-$$;
 
 -- Silos/DispatchOrderStockLocation_StockCageFullList
 
@@ -3225,19 +2867,6 @@ BEGIN
     DELETE FROM dbo."haulier" t WHERE t."haulierid" = $1;
 END $$;
 
--- Silos/Haulier_ByDispatchLoadTypeID
-CREATE TYPE dbo."usp_gethaulier_bydispatchloadtypeid_row" AS ("haulierid" integer, "hauliername" text, "isactive" boolean, "loadtypeid" integer);
-CREATE FUNCTION dbo."usp_gethaulier_bydispatchloadtypeid"("isactive" boolean DEFAULT NULL, "loadtypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_gethaulier_bydispatchloadtypeid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."haulierid",
-           t."hauliername",
-           t."isactive",
-           t."loadtypeid"
-    FROM dbo."haulier" t
-    WHERE (NOT coalesce($1, false) OR t."isactive")
-    ORDER BY t."haulierid"
-$$;
-
 -- Silos/Haulier_BySalesOrderLoadTypeID
 CREATE TYPE dbo."usp_gethaulier_bysalesorderloadtypeid_row" AS ("haulierid" integer, "hauliername" text, "isactive" boolean, "loadtypeid" integer);
 CREATE FUNCTION dbo."usp_gethaulier_bysalesorderloadtypeid"("isactive" boolean DEFAULT NULL, "loadtypeid" integer DEFAULT NULL)
@@ -3384,17 +3013,6 @@ $$;
 -- ----------------------------------------------------------------------------------------------------
 -- LoadType
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/LoadType
-CREATE TYPE dbo."usp_getloadtype_row" AS ("loadtypeid" integer, "loadtypename" text, "iscollection" boolean);
-CREATE FUNCTION dbo."usp_getloadtype"()
-RETURNS SETOF dbo."usp_getloadtype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."loadtypeid",
-           t."loadtypename",
-           t."iscollection"
-    FROM dbo."loadtype" t
-    ORDER BY t."loadtypeid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- Location
@@ -3675,36 +3293,6 @@ RETURNS SETOF dbo."usp_getmovement_conveyorlist_row" LANGUAGE sql STABLE AS $$
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
            t."tostocklocationfullname",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
-    FROM dbo."movement" t
-    ORDER BY t."movementid"
-$$;
-
--- Silos/Movement_DispatchOrderProcessedList
-CREATE TYPE dbo."usp_getmovement_dispatchorderprocessedlist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "iscurrentuser" boolean, "isrecent" boolean, "modelgroupname" text, "ownerclientname" text, "servicecontractname" text, "movementid" integer, "tostocklocationfullname" text, "addedtext" text, "toparentstocklocationid" integer, "tostocklocationid" integer, "istodispatchlayer" boolean, "assetstatusname" text, "dispatchapprovedstatusname" text, "trafficlightid" integer, "consignmentclientname" text, "stockcagestocklocationname" text, "failurecategoryname" text, "dispatchorderid" integer, "istostocklayer" boolean);
-CREATE FUNCTION dbo."usp_getmovement_dispatchorderprocessedlist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getmovement_dispatchorderprocessedlist_row" LANGUAGE sql STABLE AS $$
-    SELECT (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
-           t."assetserialno",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."iscurrentuser",
-           t."isrecent",
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."movementid",
-           t."tostocklocationfullname",
-           t."addedtext",
-           t."toparentstocklocationid",
-           t."tostocklocationid",
-           t."istodispatchlayer",
-           t."assetstatusname",
-           t."dispatchapprovedstatusname",
-           t."trafficlightid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."stockcagestocklocationid"),
-           t."failurecategoryname",
-           t."dispatchorderid",
-           t."istostocklayer"
     FROM dbo."movement" t
     ORDER BY t."movementid"
 $$;
@@ -4459,76 +4047,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetserialnolist_row" LANGUAGE sql STA
     ORDER BY t."salesorderlineid"
 $$;
 
--- Silos/SalesOrderLine_ByDispatchLoadID
-CREATE TYPE dbo."usp_getsalesorderline_bydispatchloadid_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientname" text, "dispatchorderid" integer, "locationname" text, "modelgroupname" text, "ownerclientname" text, "salesorderlineid" integer, "trafficlightid" integer, "dispatchloadid" integer, "dispatchtoclientname" text, "dispatchtoclientid" integer, "stocklocationstocklocationname" text, "criticalfailurecategoryname" text, "dispatchlayerstocklocationfullname" text, "assetstatusname" text, "dispatchapprovedstatusname" text, "dispatchorderno" integer, "returnreasonname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_bydispatchloadid"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchloadid" integer DEFAULT NULL, "dispatchtoclientid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_bydispatchloadid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelid",
-           t."assetmodelname",
-           t."assetserialno",
-           t."assettypeid",
-           t."assettypename",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."dispatchorderid",
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."salesorderlineid",
-           t."trafficlightid",
-           t."dispatchloadid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."dispatchtoclientid"),
-           t."dispatchtoclientid",
-           t."stocklocationstocklocationname",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."dispatchlayerstocklocationfullname",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           (SELECT x."dispatchapprovedstatusname" FROM dbo."dispatchapprovedstatus" x WHERE x."dispatchapprovedstatusid" = t."dispatchapprovedstatusid"),
-           t."dispatchorderno",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
-      AND ($2 IS NULL OR t."assettypeid" = $2)
-    ORDER BY t."salesorderlineid"
-$$;
-
--- Silos/SalesOrderLine_ByDispatchOrderID
-CREATE TYPE dbo."usp_getsalesorderline_bydispatchorderid_row" AS ("assettypeid" integer, "assettypename" text, "salesorderlineid" integer, "dispatchorderid" integer, "assetid" integer, "salesorderid" integer, "assetserialno" text, "trafficlightid" integer, "assetmodelname" text, "ownerclientname" text, "dispatchedtext" text, "dispatchapprovedstatusname" text, "consignmentclientname" text, "modelgroupname" text, "servicecontractname" text, "locationname" text, "assetmodelid" integer, "dispatchapprovedstatusid" integer, "criticalfailurecategoryname" text, "dispatchlayerstocklocationfullname" text, "stocklayerstocklocationfullname" text, "dispatchapproveddate" date, "dispatchapproveduserinitials" text, "handlingunitstocklocationname" text, "stocklocationstocklocationname" text, "returnreasonname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_bydispatchorderid"("assettypeid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "dispatchapprovedstatusid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_bydispatchorderid_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           t."assettypename",
-           t."salesorderlineid",
-           t."dispatchorderid",
-           t."assetid",
-           t."salesorderid",
-           t."assetserialno",
-           t."trafficlightid",
-           t."assetmodelname",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."dispatchedtext",
-           (SELECT x."dispatchapprovedstatusname" FROM dbo."dispatchapprovedstatus" x WHERE x."dispatchapprovedstatusid" = t."dispatchapprovedstatusid"),
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."assetmodelid",
-           t."dispatchapprovedstatusid",
-           (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
-           t."dispatchlayerstocklocationfullname",
-           t."stocklayerstocklocationfullname",
-           t."dispatchapproveddate",
-           t."dispatchapproveduserinitials",
-           t."handlingunitstocklocationname",
-           t."stocklocationstocklocationname",
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid")
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assettypeid" = $1)
-      AND ($2 IS NULL OR t."dispatchorderid" = $2)
-      AND ($3 IS NULL OR t."assetmodelid" = $3)
-    ORDER BY t."salesorderlineid"
-$$;
-
 -- Silos/SalesOrderLine_CheckInDuplicate
 CREATE FUNCTION dbo."usp_processsalesorderline_checkinduplicate"("assetmodelname" text DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypename" text DEFAULT NULL, "badgeclientname" text DEFAULT NULL, "duplicatetext" text DEFAULT NULL, "labelclientname" text DEFAULT NULL, "manufacturername" text DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "salesorderno" integer DEFAULT NULL, "checkedindatetime" timestamp DEFAULT NULL, "noofcaps" integer DEFAULT NULL, "assetid" integer DEFAULT NULL, "manufacturerserialno" text DEFAULT NULL, "moduleserialno" text DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -4760,34 +4278,6 @@ $$;
 
 
 
-
--- Silos/SalesOrderLine_OperativeDestructionList
-CREATE TYPE dbo."usp_getsalesorderline_operativedestructionlist_row" AS ("assetid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "destroyedtext" text, "isdestroyed" boolean, "labelclientname" text, "manufacturername" text, "ownerclientname" text, "salesorderid" integer, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "weighbridgeticketname" text, "stockcagestocklocationname" text, "stocklayerstocklocationfullname" text);
-CREATE FUNCTION dbo."usp_getsalesorderline_operativedestructionlist"("stockcagestocklocationname" text DEFAULT NULL)
-RETURNS SETOF dbo."usp_getsalesorderline_operativedestructionlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetid",
-           t."assetmodelname",
-           t."assetserialno",
-           (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypename",
-           t."badgeclientname",
-           t."consignmentclientid",
-           t."destroyedtext",
-           t."isdestroyed",
-           t."labelclientname",
-           t."manufacturername",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
-           t."salesorderid",
-           t."salesorderlineid",
-           (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."trafficlightid",
-           t."weighbridgeticketname",
-           t."stockcagestocklocationname",
-           t."stocklayerstocklocationfullname"
-    FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR upper(t."stockcagestocklocationname") = upper($1))
-    ORDER BY t."salesorderlineid"
-$$;
 
 -- Silos/SalesOrderLine_OperativeProcessingCalc
 

@@ -34,6 +34,7 @@ BEGIN
         pickedpercent = CASE WHEN l.total = 0 THEN 0 ELSE round(100.0 * l.picked / l.total, 2) END,
         pickedmovementcount = l.picked,
         isallassetsdispatched = l.total > 0 AND l.dispatched = l.total,
+        pickingcompletedate = CASE WHEN l.total > 0 AND l.picked = l.total THEN coalesce(o.pickingcompletedate, current_date) END,
         stocklocation_stockcagecount = l.cages, stocklocation_dispatchpalletcount = l.pallets,
         hasdispatchorderstocklocation = l.cages > 0,
         dispatchorderimport_validcount = i.valid, dispatchorderimport_invalidcount = i.invalid,
@@ -70,6 +71,13 @@ BEGIN
     WHERE dl.dispatchloadid IN (SELECT lo.dispatchloadid FROM dbo.dispatchloadorder lo WHERE lo.dispatchorderid = $1);
 END $$;
 
+-- The StocktakeAsset editor's save (Silos/DispatchOrder_IsUpdated): an asset of the order was moved or changed, so the
+-- order's totals are counted again.
+CREATE FUNCTION dbo.usp_ProcessDispatchOrder_IsUpdated(DispatchOrderID integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    SELECT dbo.usp_ProcessDispatchOrder_CalcTotals($1, true);
+$$;
+
 -- Puts the lines on the dispatch order (or takes them off it).
 CREATE FUNCTION dbo.SalesOrderLine_SetDispatchOrder(SalesOrderLineIDs integer[], DispatchOrderID integer)
 RETURNS void LANGUAGE plpgsql AS $$
@@ -78,6 +86,8 @@ BEGIN
         dispatchapprovedstatusid = CASE WHEN $2 IS NULL THEN NULL ELSE 1 END,
         dispatchapproveddate = CASE WHEN $2 IS NULL THEN NULL ELSE current_date END,
         dispatchapproveddatetime = CASE WHEN $2 IS NULL THEN NULL ELSE localtimestamp END,
+        dispatchapprovedbyuid = CASE WHEN $2 IS NULL THEN NULL ELSE dbo.fn_CurrentDBUserID() END,
+        dispatchapproveduserinitials = CASE WHEN $2 IS NULL THEN NULL ELSE dbo.fn_CurrentUserInitials() END,
         istransferredordispatchordestructionapproved = $2 IS NOT NULL, assetstatusid = CASE WHEN $2 IS NULL THEN 9 ELSE 8 END,
         dispatchorderno = (SELECT o.dispatchorderno FROM dbo.dispatchorder o WHERE o.dispatchorderid = $2),
         dispatchordernotext = (SELECT o.dispatchordernotext FROM dbo.dispatchorder o WHERE o.dispatchorderid = $2),

@@ -2,11 +2,16 @@
 -- assets put on it and its dispatch orders; open (IsAllOpen) until dispatched or cancelled.
 -- 210_functions_silos.sql leaves this procedure to this file.
 
+-- Who added the load and when (its "Added:"): the row takes them as usp_SaveDispatchLoad inserts it.
+ALTER TABLE dbo.dispatchload ADD COLUMN IF NOT EXISTS addedtext text;
+ALTER TABLE dbo.dispatchload ALTER COLUMN addedtext
+    SET DEFAULT concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'));
+
 CREATE TYPE dbo."usp_getdispatchload_row" AS ("dispatchdate" date, "dispatchloadid" integer, "drivername" text, "haulierid" integer, "loadtypeid" integer, "notes" text, "vehiclereg" text, "addedtext" text, "cancelledtext" text, "dispatchedtext" text, "dispatchloadstatusname" text, "dispatchpalletcount" integer, "trafficlightid" integer, "haulierbookingref" text, "dispatchloadnotext" text, "assetcount" integer, "isallopen" boolean, "dispatchloadordercount" integer, "ischargeable" boolean);
 CREATE FUNCTION dbo.usp_GetDispatchLoad(DispatchLoadID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getdispatchload_row" LANGUAGE sql STABLE AS $$
     SELECT t.dispatchdate, t.dispatchloadid, t.drivername, t.haulierid, t.loadtypeid, t.notes, t.vehiclereg,
-           NULL::text,
+           t.addedtext,
            CASE WHEN t.filterdispatchloadstatusid = 4 THEN t.dispatchloadstatusname END,
            CASE WHEN t.filterdispatchloadstatusid = 3 THEN to_char(t.dispatchdate, 'DD/MM/YYYY') END,
            coalesce(t.dispatchloadstatusname, (SELECT s.dispatchloadstatusname FROM dbo.dispatchloadstatus s WHERE s.dispatchloadstatusid = 1)),
