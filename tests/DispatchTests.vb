@@ -219,6 +219,35 @@ Public Class DispatchTests
   End Sub
 
   ''' <summary>
+  ''' A certificate of destruction names the set-up's document control text, the client's WEEE contact and the permit in
+  ''' force on its destroyed date (a WEEE permit makes a WEEE certificate); Asset Destruction lists each asset of the cage
+  ''' with its label client and its order's receipt reference.
+  ''' </summary>
+  <Fact>
+  Public Sub CertificateNamesItsPermitAndWeeeContact()
+    Dim dal = OpenDataLayer(_db)
+    Dim name = "Certificate permit " & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim order = NewOrder(_db, name)
+    Dim cage = NewCage(_db)
+    CheckIn(dal, order.SalesOrderID, cage, "CPW-" & order.SalesOrderID)
+    Scalar(_db, "UPDATE dbo.SalesOrder SET WeighbridgeTicketName = 'WB-' || SalesOrderID WHERE SalesOrderID = @p0; UPDATE dbo.SalesOrderLine SET LabelClientID = @p1 WHERE SalesOrderID = @p0", order.SalesOrderID, order.ClientID)
+    Dim listed = dal.SalesOrderLine_OperativeDestructionList.Get(cage).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal((name, "WB-" & order.SalesOrderID), (listed.Field(Of String)("LabelClientName"), listed.Field(Of String)("WeighbridgeTicketName")))
+
+    Assert.True(dal.Contact.Save(Nothing, order.ClientID, Nothing, Nothing, Nothing, Nothing, "Ada", True, False, "Lane", Nothing, Nothing, Nothing, "Compliance Lead", Nothing, True, False, False, False, False, False, False).Success)
+    Scalar(_db, "INSERT INTO dbo.DestructionPermit (PermitNo, FromDate, ToDate, IsWEEE) VALUES ('EPR-OLD', current_date - 400, current_date - 1, false), ('EPR-' || @p0, current_date - 1, current_date + 1, true)", order.SalesOrderID)
+    Dim control = CStr(Scalar(_db, "UPDATE dbo.Config SET DestructionCertificateDocumentControlText = coalesce(DestructionCertificateDocumentControlText, 'DOC-CTL-1') RETURNING DestructionCertificateDocumentControlText"))
+    Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
+    Assert.True(dal.SalesOrderLine_DestroyAll.Execute(Date.Today, cage, False).Success)
+    Dim id = CInt(Scalar(_db, "SELECT DestructionCertificateID FROM dbo.DestructionCertificate WHERE ConsignmentClientID = @p0", order.ClientID))
+    Dim certificate = dal.DestructionCertificate.Get(id).Data.Rows(0)
+    Assert.Equal(("EPR-" & order.SalesOrderID, True, "Ada Lane", "Compliance Lead", control),
+                 (certificate.Field(Of String)("PermitNo"), certificate.Field(Of Boolean)("IsWEEE"), certificate.Field(Of String)("WEEEContactName"),
+                  certificate.Field(Of String)("WEEEContactPosition"), certificate.Field(Of String)("DocumentControlText")))
+    Scalar(_db, "DELETE FROM dbo.DestructionPermit WHERE PermitNo IN ('EPR-OLD', 'EPR-' || @p0)", order.SalesOrderID)
+  End Sub
+
+  ''' <summary>
   ''' Picking by the pick dialog: the scanned asset of an order made available to pick goes on a new dispatch pallet,
   ''' which, closed, is offered to a dispatch load; put on the load and dispatched, the asset is Dispatched, the load
   ''' shows it and the pallet is Dispatched. An open pallet is not offered to a load.
