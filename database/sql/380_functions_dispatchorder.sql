@@ -57,6 +57,12 @@ RETURNS SETOF dbo."usp_getstocklocation_suggesteddispatchpallet_row" LANGUAGE sq
     ORDER BY s.stocklocationid DESC LIMIT 1
 $$;
 
+-- An order is on a load with a transport cost (Transport Costs tab, usp_SaveDispatchLoadOrder).
+CREATE FUNCTION dbo.DispatchOrder_HasTransportCost(DispatchOrderID integer)
+RETURNS boolean LANGUAGE sql STABLE AS $$
+    SELECT EXISTS (SELECT 1 FROM dbo.dispatchloadorder lo WHERE lo.dispatchorderid = $1 AND coalesce(lo.transportcost, 0) <> 0)
+$$;
+
 -- Dispatch Dates (Silos/DispatchOrder_DispatchList): the orders with assets dispatched in the date range, one row per
 -- order and dispatch date, with the assets and the pallets and stock cages they left from.
 CREATE TYPE dbo."usp_getdispatchorder_dispatchlist_row" AS ("consignmentclientid" integer, "consignmentclientname" text, "dispatcheddate" date, "dispatchedfromstockcagestocklocationcount" integer, "dispatchorderid" integer, "dispatchordertypename" text, "salesorderlinecount" integer, "trafficlightid" integer, "dispatchtoclientname" text, "dispatchordernotext" text, "hasnonzerotransportcostdispatchloadorder" boolean, "assetserialno" text, "dispatchorderimportid" integer, "errormessage" text, "rowno" integer, "shorterrormessage" text);
@@ -67,10 +73,10 @@ RETURNS SETOF dbo."usp_getdispatchorder_dispatchlist_row" LANGUAGE sql STABLE AS
            count(DISTINCT l.dispatchpalletstocklocationname)::int, o.dispatchorderid,
            (SELECT t.dispatchordertypename FROM dbo.dispatchordertype t WHERE t.dispatchordertypeid = o.dispatchordertypeid),
            count(*)::int, 1, (SELECT c.clientname FROM dbo.client c WHERE c.clientid = o.dispatchtoclientid), o.dispatchordernotext,
-           coalesce(o.hasnonzerotransportcostdispatchloadorder, false), NULL::text, NULL::int, NULL::text, NULL::int, NULL::text
+           dbo.DispatchOrder_HasTransportCost(o.dispatchorderid), NULL::text, NULL::int, NULL::text, NULL::int, NULL::text
     FROM dbo.salesorderline l JOIN dbo.dispatchorder o ON o.dispatchorderid = l.dispatchorderid
     WHERE l.dispatchapprovedstatusid = 4 AND ($1 IS NULL OR l.dispatcheddate >= $1) AND ($2 IS NULL OR l.dispatcheddate <= $2)
-      AND ($3 IS NULL OR o.consignmentclientid = $3) AND (NOT coalesce($4, false) OR o.hasnonzerotransportcostdispatchloadorder)
+      AND ($3 IS NULL OR o.consignmentclientid = $3) AND (NOT coalesce($4, false) OR dbo.DispatchOrder_HasTransportCost(o.dispatchorderid))
       AND ($5 IS NULL OR o.dispatchorderid = $5)
     GROUP BY o.dispatchorderid, l.dispatcheddate
     ORDER BY l.dispatcheddate, o.dispatchorderid

@@ -113,10 +113,9 @@ RETURNS SETOF dbo."usp_getdispatchorder_list_row" LANGUAGE sql STABLE AS $$
            t.filterdispatchorderstatusid, t.dispatchordernotext, t.dispatchtofulladdress, t.lastdispatcheddatetime, t.dispatchedassetcount,
            t.totalassetcount, t.isspecifiedserialno, t.stocklocation_dispatchpalletcount, t.isnotspecifiedserialno, t.dispatchorderpriorityid,
            t.priorityname, t.availabletoprocessdatetime, t.isrepatriation, t.ownerclientid,
-           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid), t.pickingcompletedate, c.hascost
-    FROM dbo.dispatchorder t,
-         LATERAL (SELECT EXISTS (SELECT 1 FROM dbo.dispatchloadorder lo WHERE lo.dispatchorderid = t.dispatchorderid
-                                 AND coalesce(lo.transportcost, 0) <> 0) AS hascost) c
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid), t.pickingcompletedate,
+           dbo.DispatchOrder_HasTransportCost(t.dispatchorderid)
+    FROM dbo.dispatchorder t
     WHERE ($1 IS NULL OR upper(t.clientporef) = upper(btrim($1)))
       AND ($2 IS NULL OR t.dispatchorderno = $2)
       AND ($3 IS NULL OR t.dispatchtoclientid = $3)
@@ -131,7 +130,7 @@ RETURNS SETOF dbo."usp_getdispatchorder_list_row" LANGUAGE sql STABLE AS $$
       AND ($11 IS NULL OR t.dispatchorderpriorityid = $11)
       AND (NOT coalesce($12, false) OR t.isrepatriation)
       AND ($13 IS NULL OR t.ownerclientid = $13)
-      AND (NOT coalesce($14, false) OR c.hascost)
+      AND (NOT coalesce($14, false) OR dbo.DispatchOrder_HasTransportCost(t.dispatchorderid))
     ORDER BY t.dispatchorderid
 $$;
 
