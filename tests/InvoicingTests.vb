@@ -89,6 +89,37 @@ Public Class InvoicingTests
     Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), dal.ClientInvoiceGroup.Get(clientId).Data.Rows(0).Field(Of String)(Silos.ClientInvoiceGroup.Fields.LASTUPDATEDTEXT))
   End Sub
 
+  ''' <summary>Client Details &gt; Invoice Groups: a new group saved with Is Active never ticked (its cell empty) is saved, as
+  ''' an inactive group.</summary>
+  <Fact>
+  Public Sub NewInvoiceGroupLeftInactiveIsSaved()
+    Dim dal = OpenDataLayer(_db)
+    Dim clientId = NewOrder(_db, "Inactive group client").ClientID
+    RalnoRo.WinForms.Settings.WFSV.CurrentUser = New RalnoRo.WinForms.Security.DBUser With {.DisplayName = "Test", .UserRole = "Admin",
+      .SecurityContext = New RalnoRo.WinForms.Security.SecurityContext(dal.DBUserPermission.Get(DatabaseFixture.User).Data)}
+    Try
+      Dim cfg As New GALROREN.Main.Screens.Client.Details.Configuration()
+      Dim fields As New GALROREN.Main.Screens.Client.Details.Fields(cfg)
+      GetType(RalnoRo.WinForms.Base.Configuration).GetProperty("_fields", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(cfg, fields)
+      Dim grid = fields.ClientInvoiceGroupGrid
+      grid.Data = dal.ClientInvoiceGroup.Get(clientId).Data
+      For Each c In {"COLUMN_ISDELETED", "COLUMN_HASCHANGED", "COLUMN_ERRORFLAG"}
+        grid.Data.Columns.Add(New DataColumn(c, GetType(Boolean)) With {.DefaultValue = False})
+      Next
+      grid.Data.Columns.Add("COLUMN_ERRORTEXT", GetType(String))
+      grid.Data.Rows.Add(grid.Data.NewRow())
+      grid.Data.Rows(0)("CLIENTID") = clientId
+      grid.Data.Rows(0)("CLIENTINVOICEGROUPNAME") = "South depots"
+      grid.Data.Rows(0)("COLUMN_HASCHANGED") = True
+      grid.IsDirty = True
+
+      Assert.True(New GALROREN.Main.Screens.Client.Details.DataBinder(cfg).ClientInvoiceGroupGrid_Save())
+    Finally
+      RalnoRo.WinForms.Settings.WFSV.CurrentUser = Nothing
+    End Try
+    Assert.False(CBool(OrdersData.Scalar(_db, "SELECT IsActive FROM dbo.ClientInvoiceGroup WHERE ClientID = @p0 AND ClientInvoiceGroupName = 'South depots'", clientId)))
+  End Sub
+
   ''' <summary>Client Details counts the repat and foreign model groups its grids saved (their tab captions).</summary>
   <Fact>
   Public Sub ClientDetailsCountsItsRepatAndForeignModelGroups()
@@ -119,7 +150,7 @@ Public Class InvoicingTests
   End Sub
 
   ''' <summary>Client Price Updates: a price the Client Prices grid saved from today with no end date is Current; one
-  ''' from tomorrow is not yet; each shows when it was saved (Last Updated).</summary>
+  ''' from tomorrow is not yet, nor an older one it supersedes; each shows when it was saved (Last Updated).</summary>
   <Fact>
   Public Sub PriceSavedByTheGridIsCurrentWhileTodayIsInItsDates()
     Dim dal = OpenDataLayer(_db)
@@ -128,10 +159,12 @@ Public Class InvoicingTests
     For Each fromDate In {Date.Today, Date.Today.AddDays(1)}
       Assert.True(dal.ClientPriceItem.Save(4.5D, priceId, Nothing, fromDate, Nothing, order.ClientID, 38, Nothing).Success)
     Next
+    ' an older price with no end date is superseded by today's: not Current
+    Assert.True(dal.ClientPriceItem.Save(4D, priceId, Nothing, Date.Today.AddDays(-10), Nothing, order.ClientID, 38, Nothing).Success)
 
     dal.ExpireAllCache()
     Dim items = dal.ClientPriceItem.Get(priceId).Data.AsEnumerable()
-    Assert.Equal({True, False}, items.Select(Function(r) r.Field(Of Boolean)(Silos.ClientPriceItem.Fields.ISCURRENT)))
+    Assert.Equal({True, False, False}, items.Select(Function(r) r.Field(Of Boolean)(Silos.ClientPriceItem.Fields.ISCURRENT)))
     Assert.All(items, Sub(r) Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), r.Field(Of String)(Silos.ClientPriceItem.Fields.LASTUPDATEDTEXT)))
   End Sub
 
@@ -170,6 +203,9 @@ Public Class InvoicingTests
     Dim later = dal.ClientPrice_List.Get(ClientID:=order.ClientID, FromDate:=Date.Today.AddDays(20)).Data.Rows(0)
     Assert.Equal(13.2D, later.Field(Of Decimal)(Silos.ClientPrice_List.Fields.CLIENTPRICE))
     Assert.Equal(Date.Today, later.Field(Of Date)(Silos.ClientPrice_List.Fields.CURRENTFROMDATE))
+    ' the new price and the one it ends show who changed them (Client Price Updates' Last Updated)
+    Assert.All(dal.ClientPriceItem.Get(priceId).Data.AsEnumerable().Where(Function(r) r.Field(Of Date)(Silos.ClientPriceItem.Fields.FROMDATE) <= Date.Today),
+               Sub(r) Assert.StartsWith("DA " & Date.Now.ToString("dd/MM/yyyy"), r.Field(Of String)(Silos.ClientPriceItem.Fields.LASTUPDATEDTEXT)))
   End Sub
 
   ''' <summary>
@@ -197,6 +233,113 @@ Public Class InvoicingTests
     Assert.True(dal.ClientInvoice_CalcTotals.Execute(invoiceId).Success)
     Assert.Equal("Statement Pending", Invoice(dal, invoiceId).Field(Of String)("InvoiceStatusName"))
     Assert.Equal("Closed", dal.ClientInvoiceQuery_List.Get(invoiceId).Data.Rows(0).Field(Of String)("ClientInvoiceQueryStatusName"))
+  End Sub
+
+  ''' <summary>A checked-in order of a client with a price, invoiced as Add Consignment Order Statement does; gives the invoice.</summary>
+  Private Function PricedInvoice(dal As AppDBService, clientName As String, ParamArray serials() As String) As Integer
+    Dim order = NewOrder(_db, clientName)
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), serials)
+    Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
+    Assert.True(dal.ClientPriceItem.Save(5D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, 38, Nothing).Success)
+    Dim added = dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing)
+    Assert.True(added.Success, added.ErrorMessage)
+    Return CInt(OrdersData.Scalar(_db, "SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID))
+  End Function
+
+  ''' <summary>
+  ''' The statement document (ClientInvoice.Custom.Report, e-mailed and opened from the statement) lists its own summary
+  ''' lines, then its debit and credit lines numbered on as their tabs number them, adding up to its total; a credit
+  ''' line's Related Line offers its own summary lines.
+  ''' </summary>
+  <Fact>
+  Public Sub StatementDocumentListsItsOwnLinesThenItsDebitAndCreditLines()
+    Dim dal = OpenDataLayer(_db)
+    Dim invoiceId = PricedInvoice(dal, "Document client", "DOC-1", "DOC-2")
+    PricedInvoice(dal, "Other document client", "DOC-3")
+    Assert.True(dal.ClientInvoiceDebitLine.Save(Nothing, invoiceId, "Haulage", 35D, 2, Nothing).Success)
+    Assert.True(dal.ClientInvoiceCreditLine.Save(Nothing, invoiceId, "Goodwill", 20D, 1, Nothing, Nothing, Nothing).Success)
+    Assert.True(dal.ClientInvoice_CalcTotals.Execute(invoiceId).Success)
+
+    Dim lines = dal.ClientInvoiceSummaryLine_FullList.Get(invoiceId).Data.AsEnumerable().ToList()
+    Assert.Equal({"1", "2", "3"}, lines.Select(Function(r) r.Field(Of String)("INVOICELINENO")))
+    Assert.Equal({"Asset Check In", "Haulage", "Goodwill"}, lines.Select(Function(r) r.Field(Of String)("DESCRIPTION")))
+    Assert.Equal({10D, 70D, -20D}, lines.Select(Function(r) r.Field(Of Decimal)("TOTALPRICEEXCVAT")))
+    Assert.Equal(Invoice(dal, invoiceId).Field(Of Decimal)("TotalPriceExcVAT"), lines.Sum(Function(r) r.Field(Of Decimal)("TOTALPRICEEXCVAT")))
+    Assert.Equal("2", dal.ClientInvoiceDebitLine_List.Get(invoiceId).Data.Rows(0).Field(Of String)("INVOICELINENO"))
+    Assert.Equal("3", dal.ClientInvoiceCreditLine_List.Get(invoiceId).Data.Rows(0).Field(Of String)("INVOICELINENO"))
+    Assert.Equal("1 - Asset Check In", dal.ClientInvoiceSummaryLine_SimpleList.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single().Field(Of String)("CLIENTINVOICESUMMARYLINETEXT"))
+  End Sub
+
+  ''' <summary>
+  ''' Client Statements/Invoices: an approved statement is complete and is the invoice, due after its client's credit days
+  ''' with its client's footer and frequency; its journal holds its own amounts by nominal code; its lines are no longer
+  ''' of a future version; an approval warning e-mail is listed with its type and when it went; the statement picker finds
+  ''' it by its client's name.
+  ''' </summary>
+  <Fact>
+  Public Sub ApprovedStatementIsTheInvoiceWithItsDueDateAndJournal()
+    Dim dal = OpenDataLayer(_db)
+    Dim invoiceId = PricedInvoice(dal, "Invoiced client", "INVD-1", "INVD-2")
+    Dim otherId = PricedInvoice(dal, "Journal other client", "INVD-3")
+    Dim clientId = Invoice(dal, invoiceId).Field(Of Integer)("ClientID")
+    OrdersData.Scalar(_db, "UPDATE dbo.Client SET CreditDays = 30, InvoiceFrequencyID = 2, InvoiceFooterText = 'Pay by BACS' WHERE ClientID = @p0", clientId)
+    Assert.True(dal.ClientInvoiceDebitLine.Save(Nothing, invoiceId, "Haulage", 35D, 1, Nothing).Success)
+    Assert.True(dal.ClientInvoice_CalcTotals.Execute(invoiceId).Success)
+    Dim statement = Invoice(dal, invoiceId)
+    Assert.Equal({False, False}, {statement.Field(Of Boolean)("IsComplete"), statement.Field(Of Boolean)("IsInvoice")})
+    Assert.True(dal.ClientInvoiceDebitLine.Get(CInt(dal.ClientInvoiceDebitLine_List.Get(invoiceId).Data.Rows(0)("ClientInvoiceDebitLineID"))).Data.Rows(0).Field(Of Boolean)("IsFutureVersion"))
+
+    Assert.True(dal.ClientInvoice_StatementApproved.Execute(invoiceId, 2, "Approved by phone").Success)
+    Assert.True(dal.ClientInvoiceEmail.Save(Nothing, 1, invoiceId).Success)
+    Dim approved = Invoice(dal, invoiceId)
+    Assert.Equal({True, True, True}, {approved.Field(Of Boolean)("IsComplete"), approved.Field(Of Boolean)("IsInvoice"), approved.Field(Of Boolean)("HasClientInvoiceEmail")})
+    Assert.Equal(approved.Field(Of Date)("InvoiceDate").AddDays(30), approved.Field(Of Date)("InvoiceDueDate"))
+    Assert.Equal({"Pay by BACS", "Monthly"}, {approved.Field(Of String)("ClientInvoiceFooterText"), approved.Field(Of String)("InvoiceFrequencyName")})
+    Dim journal = dal.ClientInvoiceJournal.Get(invoiceId).Data.AsEnumerable().ToList()
+    Assert.Equal(45D, journal.Sum(Function(r) r.Field(Of Decimal)("CreditAmtExcVAT")))
+    Assert.All(journal, Sub(r) Assert.Equal(invoiceId, r.Field(Of Integer)("ClientInvoiceID")))
+    Assert.Empty(dal.ClientInvoiceJournal.Get(otherId).Data.Rows) ' not approved: nothing journalled
+    Assert.False(dal.ClientInvoiceDebitLine_List.Get(invoiceId).Data.Rows(0).Field(Of Boolean)("IsFutureVersion"))
+    Dim email = dal.ClientInvoiceEmail.Get(invoiceId).Data.Rows(0)
+    Assert.Equal("Statement Approval Warning", email.Field(Of String)("ClientInvoiceEmailTypeName"))
+    Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), email.Field(Of String)("SentText"))
+    Assert.Equal({invoiceId}, dal.ClientInvoice_Search.Get("Invoiced client").Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("ClientInvoiceID")))
+  End Sub
+
+  ''' <summary>Data Admin &gt; VAT Rates: a rate runs to the day before the next one starts, the one in force today is Current,
+  ''' and each shows who saved it (Last Updated).</summary>
+  <Fact>
+  Public Sub VatRatesShowEachRatesEndAndWhoSavedIt()
+    Dim dal = OpenDataLayer(_db)
+    Dim vatType = CInt(OrdersData.Scalar(_db, "SELECT coalesce(max(VATTypeID), 0) + 100 FROM dbo.VATRate"))
+    Dim first = dal.VATRate.Save(Date.Today.AddYears(-1), 0.175D, Nothing, vatType)
+    Assert.True(first.Success, first.ErrorMessage)
+    Assert.True(dal.VATRate.Save(Date.Today.AddDays(10), 0.15D, Nothing, vatType).Success)
+
+    dal.ExpireAllCache()
+    Dim rates = dal.VATRate.Get(vatType).Data.AsEnumerable().ToList()
+    Assert.Equal({CType(Date.Today.AddDays(9), Date?), Nothing}, rates.Select(Function(r) r.Field(Of Date?)("ToDate")))
+    Assert.Equal({True, False}, rates.Select(Function(r) r.Field(Of Boolean)("IsCurrent")))
+    Assert.All(rates, Sub(r) Assert.StartsWith("DA " & Date.Now.ToString("dd/MM/yyyy"), r.Field(Of String)("LastUpdatedText")))
+  End Sub
+
+  ''' <summary>A service step's Invoice Line Type drop-down offers its step type's line types; Client Price's editor knows the Caps
+  ''' Replaced type; a client price is named by its line type (the Client Price drop-downs) and a Cost Plus Basis one is priced
+  ''' by mark-up.</summary>
+  <Fact>
+  Public Sub LineTypesFollowTheirStepTypeAndAClientPriceIsNamedByItsLineType()
+    Dim dal = OpenDataLayer(_db)
+    Dim visual = dal.InvoiceLineType_SimpleList.Get(1).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("InvoiceLineTypeName")).ToList()
+    Assert.Contains("Visual Inspection", visual)
+    Assert.All(visual, Sub(n) Assert.StartsWith("Visual", n))
+    Assert.Equal({40}, dal.InvoiceLineType_SimpleList.Get().Data.AsEnumerable().Where(Function(r) r.Field(Of Boolean)("IsCapsReplaced")).Select(Function(r) r.Field(Of Integer)("InvoiceLineTypeID")))
+
+    Dim clientId = NewOrder(_db, "Named price client").ClientID
+    Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, clientId, Nothing, Nothing, 54, Nothing).ReturnValue)
+    Dim price = dal.ClientPrice.Get(priceId).Data.Rows(0)
+    Assert.Equal("Transport Inbound Cost Plus Basis", price.Field(Of String)("ClientPriceRef"))
+    Assert.Equal({True, False}, {price.Field(Of Boolean)("IsCostPlus"), price.Field(Of Boolean)("IsNotCostPlus")})
+    Assert.Equal("Transport Inbound Cost Plus Basis", dal.ClientPrice_SimpleList.Get(ClientID:=clientId).Data.Rows(0).Field(Of String)("ClientPriceRef"))
   End Sub
 
   ''' <summary>Debit &amp; Credit Line Types: a new type goes last in its invoice type's order with who saved it; the ^

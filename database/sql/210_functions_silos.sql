@@ -80,18 +80,6 @@ END $$;
 -- ApprovalMethod
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ApprovalMethod
-CREATE TYPE dbo."usp_getapprovalmethod_row" AS ("approvalmethodid" integer, "approvalmethodname" text, "isemail" boolean, "isnotweb" boolean);
-CREATE FUNCTION dbo."usp_getapprovalmethod"("isnotweb" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getapprovalmethod_row" LANGUAGE sql STABLE AS $$
-    SELECT t."approvalmethodid",
-           t."approvalmethodname",
-           t."isemail",
-           t."isnotweb"
-    FROM dbo."approvalmethod" t
-    ORDER BY t."approvalmethodid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- Asset
 -- ----------------------------------------------------------------------------------------------------
@@ -971,81 +959,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/ClientInvoice
-CREATE TYPE dbo."usp_getclientinvoice_row" AS ("clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "clientporef" text, "fromdate" date, "fulladdress" text, "invoicedate" date, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypename" text, "salesorderid" integer, "salesorderno" integer, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer, "clientinvoicegroupname" text, "vatrate" numeric, "isinvoicegroup" boolean, "isseparate" boolean, "invoiceref" text, "totalpriceexcvat" numeric, "totalpriceincvat" numeric, "totalpricevat" numeric, "lastupdatedtext" text, "clientinvoicecreditlinecount" integer, "clientinvoicedebitlinecount" integer, "clientinvoicefilecount" integer, "clientinvoicequerycount" integer, "iscomplete" boolean, "ismanual" boolean, "ismanufacturerclient" boolean, "isnotmanual" boolean, "sageinvoiceno" text, "isstatementapprovalexceeded" boolean, "isstatementapprovalwarning" boolean, "isstatementconfirmed" boolean, "isstatementconfirmedpendingfile" boolean, "isstatementopenquery" boolean, "isstatementpending" boolean, "isstatementpendingmissingprices" boolean, "invoicesenttext" text, "statementapprovedtext" text, "statementconfirmedtext" text, "invoiceduedate" date, "clientinvoicesummarylinecount" integer, "clientinvoiceemailcount" integer, "hasclientinvoiceemail" boolean, "clientinvoicefootertext" text, "isinvoice" boolean, "hasclientinvoicecreditline" boolean, "hasclientinvoicedebitline" boolean, "clientinvoicenominalbreakdowncount" integer, "isaccruetoactivitydates" boolean, "isinvoiceconfirmed" boolean, "clientinvoicejournalcount" integer, "isinvoicesent" boolean, "approvalmethodname" text, "approvalnotes" text, "approvalmethodid" integer, "statementapprovedbycontactid" integer, "statementapprovedcontactname" text, "statementcancelledtext" text, "isstatementcancelled" boolean);
-CREATE FUNCTION dbo."usp_getclientinvoice"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoice_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientinvoicegroupid",
-           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
-           t."clientinvoiceid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."clientporef",
-           t."fromdate",
-           t."fulladdress",
-           t."invoicedate",
-           t."invoicefrequencyname",
-           t."invoicestatusname",
-           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
-           t."salesorderid",
-           t."salesorderno",
-           t."statementdate",
-           t."statementversionno",
-           t."todate",
-           t."trafficlightid",
-           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
-           t."vatrate",
-           t."isinvoicegroup",
-           t."isseparate",
-           t."invoiceref",
-           t."totalpriceexcvat",
-           t."totalpriceincvat",
-           t."totalpricevat",
-           t."lastupdatedtext",
-           (SELECT count(*)::int FROM dbo."clientinvoicecreditline" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
-           (SELECT count(*)::int FROM dbo."clientinvoicedebitline" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
-           (SELECT count(*)::int FROM dbo."clientinvoicefile" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
-           (SELECT count(*)::int FROM dbo."clientinvoicequery" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
-           t."iscomplete",
-           t."ismanual",
-           t."ismanufacturerclient",
-           t."isnotmanual",
-           t."sageinvoiceno",
-           t."isstatementapprovalexceeded",
-           t."isstatementapprovalwarning",
-           t."isstatementconfirmed",
-           t."isstatementconfirmedpendingfile",
-           t."isstatementopenquery",
-           t."isstatementpending",
-           t."isstatementpendingmissingprices",
-           t."invoicesenttext",
-           t."statementapprovedtext",
-           t."statementconfirmedtext",
-           t."invoiceduedate",
-           (SELECT count(*)::int FROM dbo."clientinvoicesummaryline" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
-           (SELECT count(*)::int FROM dbo."clientinvoiceemail" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
-           t."hasclientinvoiceemail",
-           t."clientinvoicefootertext",
-           t."isinvoice",
-           t."hasclientinvoicecreditline",
-           t."hasclientinvoicedebitline",
-           (SELECT count(*)::int FROM dbo."clientinvoicenominalbreakdown" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
-           t."isaccruetoactivitydates",
-           t."isinvoiceconfirmed",
-           (SELECT count(*)::int FROM dbo."clientinvoicejournal" x WHERE x."clientinvoiceid" = t."clientinvoiceid"),
-           t."isinvoicesent",
-           (SELECT x."approvalmethodname" FROM dbo."approvalmethod" x WHERE x."approvalmethodid" = t."approvalmethodid"),
-           t."approvalnotes",
-           t."approvalmethodid",
-           t."statementapprovedbycontactid",
-           t."statementapprovedcontactname",
-           t."statementcancelledtext",
-           t."isstatementcancelled"
-    FROM dbo."clientinvoice" t
-    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
-    ORDER BY t."clientinvoiceid"
-$$;
-
--- Silos/ClientInvoice
 CREATE FUNCTION dbo."usp_saveclientinvoice"(INOUT "clientinvoiceid" integer DEFAULT NULL, "clientporef" text DEFAULT NULL, "sageinvoiceno" text DEFAULT NULL, "isaccruetoactivitydates" boolean DEFAULT NULL, "clientid" integer DEFAULT NULL, "webuid" integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
 #variable_conflict use_column
@@ -1096,28 +1009,6 @@ RETURNS SETOF dbo."usp_getclientinvoice_invoiceweblist_row" LANGUAGE sql STABLE 
            t."trafficlightid"
     FROM dbo."clientinvoice" t
     WHERE ($3 IS NULL OR t."clientid" = $3)
-    ORDER BY t."clientinvoiceid"
-$$;
-
--- Silos/ClientInvoice_Search
-CREATE TYPE dbo."usp_getclientinvoice_search_row" AS ("clientid" integer, "clientinvoicegroupname" text, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypename" text, "salesorderno" integer, "statementversionno" integer, "trafficlightid" integer, "invoiceref" text);
-CREATE FUNCTION dbo."usp_getclientinvoice_search"("dbsearchtext" text DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoice_search_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
-           (SELECT x."clientinvoicegrouptypename" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"),
-           t."clientinvoiceid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."invoicefrequencyname",
-           t."invoicestatusname",
-           (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
-           t."salesorderno",
-           t."statementversionno",
-           t."trafficlightid",
-           t."invoiceref"
-    FROM dbo."clientinvoice" t
-    WHERE ($2 IS NULL OR t."clientid" = $2)
-      AND ($3 IS NULL OR t."clientinvoiceid" = $3)
     ORDER BY t."clientinvoiceid"
 $$;
 
@@ -1196,123 +1087,17 @@ $$;
 -- ClientInvoiceCreditLine
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientInvoiceCreditLine
-CREATE TYPE dbo."usp_getclientinvoicecreditline_row" AS ("clientinvoicecreditlineid" integer, "clientinvoiceid" integer, "description" text, "itemprice" numeric, "itemqty" integer, "ncrref" text, "debitcreditinvoicelinetypeid" integer, "isncrrefreq" boolean, "relatedclientinvoicesummarylineid" integer, "isfutureversion" boolean, "ismanual" boolean, "clientid" integer);
-CREATE FUNCTION dbo."usp_getclientinvoicecreditline"("clientinvoicecreditlineid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicecreditline_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoicecreditlineid",
-           t."clientinvoiceid",
-           t."description",
-           t."itemprice",
-           t."itemqty",
-           t."ncrref",
-           t."debitcreditinvoicelinetypeid",
-           t."isncrrefreq",
-           t."relatedclientinvoicesummarylineid",
-           t."isfutureversion",
-           t."ismanual",
-           t."clientid"
-    FROM dbo."clientinvoicecreditline" t
-    WHERE ($1 IS NULL OR t."clientinvoicecreditlineid" = $1)
-    ORDER BY t."clientinvoicecreditlineid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceDebitLine
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientInvoiceDebitLine
-CREATE TYPE dbo."usp_getclientinvoicedebitline_row" AS ("clientinvoicedebitlineid" integer, "clientinvoiceid" integer, "description" text, "itemprice" numeric, "itemqty" integer, "debitcreditinvoicelinetypeid" integer, "isfutureversion" boolean, "clientid" integer, "ismanual" boolean);
-CREATE FUNCTION dbo."usp_getclientinvoicedebitline"("clientinvoicedebitlineid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicedebitline_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoicedebitlineid",
-           t."clientinvoiceid",
-           t."description",
-           t."itemprice",
-           t."itemqty",
-           t."debitcreditinvoicelinetypeid",
-           t."isfutureversion",
-           t."clientid",
-           t."ismanual"
-    FROM dbo."clientinvoicedebitline" t
-    WHERE ($1 IS NULL OR t."clientinvoicedebitlineid" = $1)
-    ORDER BY t."clientinvoicedebitlineid"
-$$;
-
--- Silos/ClientInvoiceDebitLine_List
-CREATE TYPE dbo."usp_getclientinvoicedebitline_list_row" AS ("clientinvoicedebitlineid" integer, "clientinvoiceid" integer, "invoicelineno" text, "itemprice" numeric, "itemqty" integer, "linepriceexcvat" numeric, "linetypename" text, "shortdescription" text, "statementversionno" integer, "trafficlightid" integer, "isfutureversion" boolean, "clientid" integer);
-CREATE FUNCTION dbo."usp_getclientinvoicedebitline_list"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicedebitline_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoicedebitlineid",
-           t."clientinvoiceid",
-           t."invoicelineno",
-           t."itemprice",
-           t."itemqty",
-           t."linepriceexcvat",
-           t."linetypename",
-           t."shortdescription",
-           t."statementversionno",
-           t."trafficlightid",
-           t."isfutureversion",
-           t."clientid"
-    FROM dbo."clientinvoicedebitline" t
-    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
-    ORDER BY t."clientinvoicedebitlineid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceEmail
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientInvoiceEmail
-CREATE TYPE dbo."usp_getclientinvoiceemail_row" AS ("clientinvoiceemailid" integer, "clientinvoiceemailtypename" text, "clientinvoiceid" integer, "senttext" text, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getclientinvoiceemail"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoiceemail_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoiceemailid",
-           t."clientinvoiceemailtypename",
-           t."clientinvoiceid",
-           t."senttext",
-           t."trafficlightid"
-    FROM dbo."clientinvoiceemail" t
-    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
-    ORDER BY t."clientinvoiceemailid"
-$$;
-
--- Silos/ClientInvoiceEmail
-CREATE FUNCTION dbo."usp_saveclientinvoiceemail"(INOUT "clientinvoiceemailid" integer DEFAULT NULL, "clientinvoiceemailtypeid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."clientinvoiceemail" AS t ("clientinvoiceemailtypeid", "clientinvoiceid") VALUES ($2, $3) RETURNING t."clientinvoiceemailid" INTO "usp_saveclientinvoiceemail"."clientinvoiceemailid";
-    ELSE
-        UPDATE dbo."clientinvoiceemail" AS t SET "clientinvoiceemailtypeid" = $2, "clientinvoiceid" = $3 WHERE t."clientinvoiceemailid" = $1;
-    END IF;
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceFile
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientInvoiceFile
-CREATE TYPE dbo."usp_getclientinvoicefile_row" AS ("clientid" integer, "clientinvoicefileid" integer, "clientinvoiceid" integer, "filerefid" integer, "isclientinvoicedocument" boolean, "isclientvisible" boolean, "isinvoice" boolean, "isstatement" boolean, "lastupdatedtext" text, "filesubtypename" text, "filereffullname" text);
-CREATE FUNCTION dbo."usp_getclientinvoicefile"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicefile_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientid",
-           t."clientinvoicefileid",
-           t."clientinvoiceid",
-           t."filerefid",
-           t."isclientinvoicedocument",
-           t."isclientvisible",
-           t."isinvoice",
-           t."isstatement",
-           t."lastupdatedtext",
-           t."filesubtypename",
-           t."filereffullname"
-    FROM dbo."clientinvoicefile" t
-    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
-    ORDER BY t."clientinvoicefileid"
-$$;
 
 -- Silos/ClientInvoiceFile
 CREATE FUNCTION dbo."usp_deleteclientinvoicefile"("clientinvoicefileid" integer DEFAULT NULL)
@@ -1387,36 +1172,9 @@ END $$;
 -- ClientInvoiceGroupType
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientInvoiceGroupType
-CREATE TYPE dbo."usp_getclientinvoicegrouptype_row" AS ("clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "isinvoicegroup" boolean, "isuseroption" boolean);
-CREATE FUNCTION dbo."usp_getclientinvoicegrouptype"("clientinvoicegrouptypeid" integer DEFAULT NULL, "isuseroption" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicegrouptype_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoicegrouptypeid",
-           t."clientinvoicegrouptypename",
-           t."isinvoicegroup",
-           t."isuseroption"
-    FROM dbo."clientinvoicegrouptype" t
-    WHERE ($1 IS NULL OR t."clientinvoicegrouptypeid" = $1)
-    ORDER BY t."clientinvoicegrouptypeid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceJournal
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientInvoiceJournal
-CREATE TYPE dbo."usp_getclientinvoicejournal_row" AS ("clientinvoiceid" integer, "clientinvoicejournalid" integer, "creditamtexcvat" numeric, "debitamtexcvat" numeric, "journaldate" date, "nominalfullname" text);
-CREATE FUNCTION dbo."usp_getclientinvoicejournal"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicejournal_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoiceid",
-           t."clientinvoicejournalid",
-           t."creditamtexcvat",
-           t."debitamtexcvat",
-           t."journaldate",
-           t."nominalfullname"
-    FROM dbo."clientinvoicejournal" t
-    ORDER BY t."clientinvoicejournalid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceLine
@@ -1653,46 +1411,9 @@ END $$;
 -- ClientInvoiceStatus
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ClientInvoiceStatus
-CREATE TYPE dbo."usp_getclientinvoicestatus_row" AS ("invoicestatusid" integer, "invoicestatusname" text, "isclientvisible" boolean, "isstatement" boolean);
-CREATE FUNCTION dbo."usp_getclientinvoicestatus"("isclientvisible" boolean DEFAULT NULL, "isstatement" boolean DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicestatus_row" LANGUAGE sql STABLE AS $$
-    SELECT t."invoicestatusid",
-           t."invoicestatusname",
-           t."isclientvisible",
-           t."isstatement"
-    FROM dbo."clientinvoicestatus" t
-    ORDER BY t."clientinvoicestatusid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceSummaryLine
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/ClientInvoiceSummaryLine_FullList
-CREATE TYPE dbo."usp_getclientinvoicesummaryline_fulllist_row" AS ("clientinvoiceid" integer, "description" text, "invoicelineno" text, "invoicelinetypename" text, "itemprice" numeric, "itemqty" integer, "totalpriceexcvat" numeric);
-CREATE FUNCTION dbo."usp_getclientinvoicesummaryline_fulllist"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicesummaryline_fulllist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoiceid",
-           t."description",
-           t."invoicelineno",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemprice",
-           t."itemqty",
-           t."totalpriceexcvat"
-    FROM dbo."clientinvoicesummaryline" t
-    ORDER BY t."clientinvoicesummarylineid"
-$$;
-
--- Silos/ClientInvoiceSummaryLine_SimpleList
-CREATE TYPE dbo."usp_getclientinvoicesummaryline_simplelist_row" AS ("clientinvoicesummarylineid" integer, "clientinvoicesummarylinetext" text);
-CREATE FUNCTION dbo."usp_getclientinvoicesummaryline_simplelist"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoicesummaryline_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoicesummarylineid",
-           t."clientinvoicesummarylinetext"
-    FROM dbo."clientinvoicesummaryline" t
-    ORDER BY t."clientinvoicesummarylineid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- ClientPrice
@@ -1717,18 +1438,6 @@ RETURNS SETOF dbo."usp_getclientprice_row" LANGUAGE sql STABLE AS $$
     WHERE ($1 IS NULL OR t."clientpriceid" = $1)
     ORDER BY t."clientpriceid"
 $$;
-
--- Silos/ClientPrice
-CREATE FUNCTION dbo."usp_saveclientprice"("assetmodelid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, INOUT "clientpriceid" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $4 IS NULL OR $4 = 0 THEN
-        INSERT INTO dbo."clientprice" AS t ("assetmodelid", "assettypeid", "clientid", "hazardgroupid", "invoicelinetypeid", "smartmetergroupid") VALUES ($1, $2, $3, $5, $6, $7) RETURNING t."clientpriceid" INTO "usp_saveclientprice"."clientpriceid";
-    ELSE
-        UPDATE dbo."clientprice" AS t SET "assetmodelid" = $1, "assettypeid" = $2, "clientid" = $3, "hazardgroupid" = $5, "invoicelinetypeid" = $6, "smartmetergroupid" = $7 WHERE t."clientpriceid" = $4;
-    END IF;
-END $$;
 
 -- Silos/ClientPrice
 CREATE FUNCTION dbo."usp_deleteclientprice"("clientpriceid" integer DEFAULT NULL)
@@ -3360,19 +3069,6 @@ RETURNS SETOF dbo."usp_getinvoicelinetype_list_row" LANGUAGE sql STABLE AS $$
            t."pricedesc",
            t."shortinternaldesc",
            t."internaldesc"
-    FROM dbo."invoicelinetype" t
-    ORDER BY t."invoicelinetypeid"
-$$;
-
--- Silos/InvoiceLineType_SimpleList
-CREATE TYPE dbo."usp_getinvoicelinetype_simplelist_row" AS ("invoicelinetypeid" integer, "invoicelinetypename" text, "isnotpricebyassettype" boolean, "serviceitemtypeid" integer, "iscapsreplaced" boolean);
-CREATE FUNCTION dbo."usp_getinvoicelinetype_simplelist"("serviceitemtypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getinvoicelinetype_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."invoicelinetypeid",
-           t."invoicelinetypename",
-           t."isnotpricebyassettype",
-           t."serviceitemtypeid",
-           t."iscapsreplaced"
     FROM dbo."invoicelinetype" t
     ORDER BY t."invoicelinetypeid"
 $$;
@@ -6423,35 +6119,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 -- VATRate
 -- ----------------------------------------------------------------------------------------------------
-
--- Silos/VATRate
-CREATE TYPE dbo."usp_getvatrate_row" AS ("fromdate" date, "iscurrent" boolean, "lastupdatedtext" text, "todate" date, "vatrate" numeric, "vatrateid" integer, "vattypeid" integer, "trafficlightid" integer);
-CREATE FUNCTION dbo."usp_getvatrate"("vattypeid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getvatrate_row" LANGUAGE sql STABLE AS $$
-    SELECT t."fromdate",
-           t."iscurrent",
-           t."lastupdatedtext",
-           t."todate",
-           t."vatrate",
-           t."vatrateid",
-           t."vattypeid",
-           t."trafficlightid"
-    FROM dbo."vatrate" t
-    WHERE ($1 IS NULL OR t."vattypeid" = $1)
-    ORDER BY t."vatrateid"
-$$;
-
--- Silos/VATRate
-CREATE FUNCTION dbo."usp_savevatrate"("fromdate" date DEFAULT NULL, "vatrate" numeric DEFAULT NULL, INOUT "vatrateid" integer DEFAULT NULL, "vattypeid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."vatrate" AS t ("fromdate", "vatrate", "vattypeid") VALUES ($1, $2, $4) RETURNING t."vatrateid" INTO "usp_savevatrate"."vatrateid";
-    ELSE
-        UPDATE dbo."vatrate" AS t SET "fromdate" = $1, "vatrate" = $2, "vattypeid" = $4 WHERE t."vatrateid" = $3;
-    END IF;
-END $$;
 
 -- Silos/VATRate
 CREATE FUNCTION dbo."usp_deletevatrate"("vatrateid" integer DEFAULT NULL)

@@ -135,6 +135,34 @@ BEGIN
     WHERE c.clientinvoiceid = c0.clientinvoiceid AND ($1 IS NULL OR c0.clientinvoiceid = $1);
 END $$;
 
+-- The lines of a statement as its document lists them: its summary lines, then its debit lines, then its credit lines
+-- (less), numbered on from 1, each with its line type, and its nominal code as the line type names it.
+CREATE FUNCTION dbo.ClientInvoice_DocumentLine(ClientInvoiceID integer)
+RETURNS TABLE (kind integer, lineid integer, invoicelineno integer, invoicelinetypename text, description text, itemprice numeric,
+               itemqty integer, totalpriceexcvat numeric, nominalfullname text) LANGUAGE sql STABLE AS $$
+    SELECT x.kind, x.lineid, (row_number() OVER (ORDER BY x.kind, x.k1, x.k2, x.lineid))::int, x.typename, x.description,
+           x.itemprice, x.itemqty, x.total, x.nominal
+    FROM (SELECT 1 AS kind, s.clientinvoicesummarylineid AS lineid, s.invoicelinetypeid AS k1, s.assettypeid AS k2,
+                 t.invoicelinetypename AS typename, s.description, s.itemprice, s.itemqty, s.totalpriceexcvat AS total,
+                 nullif(t.nominalcode, '') AS nominal
+          FROM dbo.clientinvoicesummaryline s LEFT JOIN dbo.invoicelinetype t ON t.invoicelinetypeid = s.invoicelinetypeid
+          WHERE s.clientinvoiceid = $1
+          UNION ALL
+          SELECT 2, d.clientinvoicedebitlineid, 0, 0, y.linetypename, d.description, d.itemprice, d.itemqty,
+                 coalesce(d.itemprice, 0) * coalesce(d.itemqty, 1),
+                 coalesce(n.nominalfullname, n.nominalcode || ' - ' || n.nominalname, nullif(y.nominalcode, ''))
+          FROM dbo.clientinvoicedebitline d LEFT JOIN dbo.debitcreditinvoicelinetype y ON y.debitcreditinvoicelinetypeid = d.debitcreditinvoicelinetypeid
+          LEFT JOIN dbo.nominalcode n ON n.nominalcodeid = y.nominalcodeid
+          WHERE d.clientinvoiceid = $1
+          UNION ALL
+          SELECT 3, d.clientinvoicecreditlineid, 0, 0, y.linetypename, d.description, d.itemprice, d.itemqty,
+                 -abs(coalesce(d.itemprice, 0) * coalesce(d.itemqty, 1)),
+                 coalesce(n.nominalfullname, n.nominalcode || ' - ' || n.nominalname, nullif(y.nominalcode, ''))
+          FROM dbo.clientinvoicecreditline d LEFT JOIN dbo.debitcreditinvoicelinetype y ON y.debitcreditinvoicelinetypeid = d.debitcreditinvoicelinetypeid
+          LEFT JOIN dbo.nominalcode n ON n.nominalcodeid = y.nominalcodeid
+          WHERE d.clientinvoiceid = $1) x
+$$;
+
 -- A new invoice of a client, to which the caller attaches lines.
 CREATE FUNCTION dbo.ClientInvoice_New(ClientID integer, SalesOrderID integer, ClientInvoiceGroupID integer, IsManual boolean,
         ClientPORef text)
@@ -225,6 +253,13 @@ BEGIN
     PERFORM dbo.usp_ProcessClientInvoice_CalcTotals(ClientInvoiceID);
 END $$;
 
+-- A statement is open (its lines go on its next version) until it is approved or cancelled.
+CREATE FUNCTION dbo.ClientInvoice_IsOpen(ClientInvoiceID integer)
+RETURNS boolean LANGUAGE sql STABLE AS $$
+    SELECT coalesce((SELECT c.statementapprovedtext IS NULL AND NOT coalesce(c.isstatementcancelled, false)
+                     FROM dbo.clientinvoice c WHERE c.clientinvoiceid = $1), false)
+$$;
+
 CREATE FUNCTION dbo.ClientInvoice_CheckOpen(ClientInvoiceID integer)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
@@ -289,10 +324,12 @@ CREATE TYPE dbo."usp_getclientinvoicecreditline_list_row" AS ("clientinvoicecred
 CREATE FUNCTION dbo.usp_GetClientInvoiceCreditLine_List(ClientInvoiceID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoicecreditline_list_row" LANGUAGE sql STABLE AS $$
     SELECT t.clientinvoicecreditlineid, t.clientinvoiceid,
-           (row_number() OVER (ORDER BY t.clientinvoicecreditlineid))::text, t.itemprice, t.itemqty, t.linepriceexcvat,
-           t.ncrref, t.linetypename, t.shortdescription, t.statementversionno, t.trafficlightid,
+           (SELECT x.invoicelineno::text FROM dbo.ClientInvoice_DocumentLine(t.clientinvoiceid) x WHERE x.kind = 3 AND x.lineid = t.clientinvoicecreditlineid),
+           t.itemprice, t.itemqty, t.linepriceexcvat,
+           t.ncrref, t.linetypename, t.shortdescription,
+           coalesce(t.statementversionno, (SELECT c.statementversionno FROM dbo.clientinvoice c WHERE c.clientinvoiceid = t.clientinvoiceid)), t.trafficlightid,
            (SELECT s.invoicelineno FROM dbo.clientinvoicesummaryline s WHERE s.clientinvoicesummarylineid = t.relatedclientinvoicesummarylineid),
-           t.isfutureversion, t.clientid
+           dbo.ClientInvoice_IsOpen(t.clientinvoiceid), t.clientid
     FROM dbo.clientinvoicecreditline t
     WHERE t.clientinvoiceid = $1
     ORDER BY t.clientinvoicecreditlineid
@@ -412,16 +449,9 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     DELETE FROM dbo.clientinvoicenominalbreakdown b WHERE b.clientinvoiceid = $1;
     INSERT INTO dbo.clientinvoicenominalbreakdown (clientinvoiceid, nominalfullname, totalexcvat)
-    SELECT $1, coalesce(x.nominal, 'No Nominal Code'), sum(x.amount)
-    FROM (SELECT (SELECT t.nominalcode FROM dbo.invoicelinetype t WHERE t.invoicelinetypeid = l.invoicelinetypeid) AS nominal,
-                 l.linepriceexcvat AS amount FROM dbo.clientinvoiceline l WHERE l.clientinvoiceid = $1
-          UNION ALL
-          SELECT (SELECT t.nominalcode FROM dbo.debitcreditinvoicelinetype t WHERE t.debitcreditinvoicelinetypeid = d.debitcreditinvoicelinetypeid),
-                 d.linepriceexcvat FROM dbo.clientinvoicedebitline d WHERE d.clientinvoiceid = $1
-          UNION ALL
-          SELECT (SELECT t.nominalcode FROM dbo.debitcreditinvoicelinetype t WHERE t.debitcreditinvoicelinetypeid = d.debitcreditinvoicelinetypeid),
-                 d.linepriceexcvat FROM dbo.clientinvoicecreditline d WHERE d.clientinvoiceid = $1) x
-    GROUP BY x.nominal;
+    SELECT $1, coalesce(x.nominalfullname, 'No Nominal Code'), sum(x.totalpriceexcvat)
+    FROM dbo.ClientInvoice_DocumentLine($1) x
+    GROUP BY x.nominalfullname;
 END $$;
 
 -- Batch increment (ClientPriceItem.Editor) of the client's prices (by type filters) that have an item before the date:
@@ -451,11 +481,14 @@ BEGIN
     DELETE FROM dbo.clientpriceitem f USING dbo.clientpriceitem i
     WHERE i.clientpriceitemid = ANY (v_ids) AND f.clientpriceid = i.clientpriceid AND f.fromdate >= $4;
     INSERT INTO dbo.clientpriceitem (clientpriceid, clientid, invoicelinetypeid, assettypeid, assetmodelid, fromdate, markuppercent,
-            clientprice, iscurrent, trafficlightid)
+            clientprice, iscurrent, trafficlightid, lastupdatedtext)
     SELECT i.clientpriceid, i.clientid, i.invoicelinetypeid, i.assettypeid, i.assetmodelid, $4, i.markuppercent,
-           round((i.clientprice + coalesce($5, 0)) * (1 + coalesce($6, 0) / 100), 2), $4 <= current_date, 1
+           round((i.clientprice + coalesce($5, 0)) * (1 + coalesce($6, 0) / 100), 2), $4 <= current_date, 1,
+           concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
     FROM dbo.clientpriceitem i WHERE i.clientpriceitemid = ANY (v_ids);
-    UPDATE dbo.clientpriceitem i SET todate = $4 - 1, iscurrent = ($4 > current_date) WHERE i.clientpriceitemid = ANY (v_ids);
+    UPDATE dbo.clientpriceitem i SET todate = $4 - 1, iscurrent = ($4 > current_date),
+        lastupdatedtext = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    WHERE i.clientpriceitemid = ANY (v_ids);
     ClientPriceItemCount := cardinality(v_ids);
 END $$;
 

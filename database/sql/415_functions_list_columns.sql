@@ -116,31 +116,3 @@ BEGIN
     END IF;
 END $$;
 
--- Silos/ClientPriceItem (Client Price Updates): a price item is current while today is in its dates, whichever save
--- gave them.
-CREATE TYPE dbo."usp_getclientpriceitem_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "clientname" text, "clientprice" numeric, "clientpriceid" integer, "clientpriceitemid" integer, "fromdate" date, "invoicelinetypeid" integer, "invoicelinetypename" text, "iscurrent" boolean, "lastupdatedtext" text, "markuppercent" numeric, "todate" date, "trafficlightid" integer, "assetmodelid" integer, "hazardgroupid" integer, "smartmetergroupid" integer);
-CREATE FUNCTION dbo."usp_getclientpriceitem"("clientpriceid" integer DEFAULT NULL, "clientpriceitemid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientpriceitem_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettypeid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."clientid",
-           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
-           t."clientprice",
-           t."clientpriceid",
-           t."clientpriceitemid",
-           t."fromdate",
-           t."invoicelinetypeid",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."fromdate" <= current_date AND (t."todate" IS NULL OR t."todate" >= current_date),
-           t."lastupdatedtext",
-           t."markuppercent",
-           t."todate",
-           t."trafficlightid",
-           t."assetmodelid",
-           t."hazardgroupid",
-           t."smartmetergroupid"
-    FROM dbo."clientpriceitem" t
-    WHERE ($1 IS NULL OR t."clientpriceid" = $1)
-      AND ($2 IS NULL OR t."clientpriceitemid" = $2)
-    ORDER BY t."clientpriceitemid"
-$$;

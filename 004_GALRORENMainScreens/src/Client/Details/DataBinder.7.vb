@@ -89,7 +89,7 @@ Namespace Client.Details
                     Where r.Field(Of Boolean?)(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_HASCHANGED.ColumnName) AndAlso Not r.Field(Of Boolean?)(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_ISDELETED.ColumnName))
                     ' CLIENTINVOICEGROUPID is passed with the other values, so Save receives the
                     ' row's key whether the row is new or existing.
-                    Dim result = APSV.DataLayer.ClientInvoiceGroup.Save(changedRow.Field(Of Integer?)(ClientInvoiceGroup.Fields.CLIENTID), changedRow.Field(Of Integer?)(ClientInvoiceGroup.Fields.CLIENTINVOICEGROUPID), changedRow.Field(Of String)(ClientInvoiceGroup.Fields.CLIENTINVOICEGROUPNAME), changedRow.Field(Of String)(ClientInvoiceGroup.Fields.DESCRIPTION), changedRow.Field(Of Boolean?)(ClientInvoiceGroup.Fields.ISACTIVE))
+                    Dim result = APSV.DataLayer.ClientInvoiceGroup.Save(changedRow.Field(Of Integer?)(ClientInvoiceGroup.Fields.CLIENTID), changedRow.Field(Of Integer?)(ClientInvoiceGroup.Fields.CLIENTINVOICEGROUPID), changedRow.Field(Of String)(ClientInvoiceGroup.Fields.CLIENTINVOICEGROUPNAME), changedRow.Field(Of String)(ClientInvoiceGroup.Fields.DESCRIPTION), changedRow.Field(Of Boolean?)(ClientInvoiceGroup.Fields.ISACTIVE).GetValueOrDefault)
                     If Not result.Success Then
                         If result.IsNotValidation Then MainForm.LogScreenProcResultError(result)
                         changedRow.SetField(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_ERRORTEXT.ColumnName, result.UserErrorMessage)
