@@ -268,6 +268,9 @@ Public Class InvoicingTests
     Assert.Equal("2", dal.ClientInvoiceDebitLine_List.Get(invoiceId).Data.Rows(0).Field(Of String)("INVOICELINENO"))
     Assert.Equal("3", dal.ClientInvoiceCreditLine_List.Get(invoiceId).Data.Rows(0).Field(Of String)("INVOICELINENO"))
     Assert.Equal("1 - Asset Check In", dal.ClientInvoiceSummaryLine_SimpleList.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single().Field(Of String)("CLIENTINVOICESUMMARYLINETEXT"))
+    ' its activity export and the breakdown's export keep to the statement and the serial number asked for
+    Assert.Equal({"DOC-1", "DOC-2"}, dal.ClientInvoiceLine_AssetActivity.Get(invoiceId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("ASSETSERIALNO")))
+    Assert.Equal({"DOC-2"}, dal.ClientInvoiceLine_ExportList.Get(AssetSerialNo:="DOC-2", ClientInvoiceID:=invoiceId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("ASSETSERIALNO")))
   End Sub
 
   ''' <summary>

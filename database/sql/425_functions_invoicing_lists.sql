@@ -324,3 +324,115 @@ RETURNS SETOF dbo."usp_getinvoicelinetype_simplelist_row" LANGUAGE sql STABLE AS
     WHERE $1 IS NULL OR t.serviceitemtypeid = $1
     ORDER BY t.invoicelinetypeid
 $$;
+
+-- An invoice line with what its asset's rows hold (the statement's activity, storage and transport exports and the Invoice
+-- Lines export): the asset's dispatch order and load, its destruction certificate, critical failure, contract, the contract's
+-- step of the line's type, its cage and status; a storage line's days; an RHD line type and a hazardous battery one by name.
+CREATE FUNCTION dbo.ClientInvoiceLine_Detail(ClientInvoiceID integer)
+RETURNS TABLE (clientinvoicelineid integer, dispatchorderno integer, dispatchloadno integer, certificateno integer, certificatenotext text,
+               failurecode text, failurecategoryname text, servicecontractid integer, serviceitemname text, stocklocationname text,
+               lastassetstatusname text, hazardgroupid integer, smartmetergroupid integer, compositestartdate date, compositeenddate date,
+               noofdays integer, isrhd boolean, ishazardousbatteryanddestructionapproved boolean) LANGUAGE sql STABLE AS $$
+    SELECT t.clientinvoicelineid, coalesce(t.dispatchorderno, o.dispatchorderno), coalesce(t.dispatchloadno, d.dispatchloadno),
+           coalesce(t.certificateno, c.certificateno), coalesce(t.certificatenotext, c.certificatenotext),
+           coalesce(t.failurecode, f.failurecode), coalesce(t.failurecategoryname, f.failurecategoryname), x.servicecontractid,
+           coalesce(t.serviceitemname, t.serviceitemfullname, (SELECT i.serviceitemname FROM dbo.serviceitem i WHERE i.servicecontractid = x.servicecontractid
+                                                               AND i.invoicelinetypeid = t.invoicelinetypeid ORDER BY i.sortorder, i.serviceitemid LIMIT 1)),
+           coalesce(t.stocklocationname, t.laststocklocationname, l.stockcagestocklocationname),
+           coalesce(t.lastassetstatusname, (SELECT s.assetstatusname FROM dbo.assetstatus s WHERE s.assetstatusid = a.assetstatusid)),
+           coalesce(t.hazardgroupid, m.hazardgroupid), coalesce(t.smartmetergroupid, m.smartmetergroupid),
+           coalesce(t.compositestartdate, t.fromdate), coalesce(t.compositeenddate, t.todate),
+           coalesce(t.noofdays, t.todate - t.fromdate + 1), t.invoicelinetypeid IN (48, 51), t.invoicelinetypeid IN (49, 50, 51, 65, 66)
+    FROM dbo.clientinvoiceline t
+    LEFT JOIN dbo.asset a ON a.assetid = t.assetid
+    LEFT JOIN LATERAL (SELECT s.* FROM dbo.salesorderline s WHERE s.salesorderid = t.salesorderid
+                       AND (s.assetid = t.assetid OR upper(s.assetserialno) = upper(t.assetserialno)) ORDER BY s.salesorderlineid LIMIT 1) l ON true
+    LEFT JOIN dbo.dispatchorder o ON o.dispatchorderid = coalesce(a.dispatchorderid, l.dispatchorderid)
+    LEFT JOIN dbo.dispatchload d ON d.dispatchloadid = coalesce(t.dispatchloadid, o.dispatchloadid)
+    LEFT JOIN dbo.destructioncertificate c ON c.destructioncertificateid = coalesce(t.destructioncertificateid, l.destructioncertificateid)
+    LEFT JOIN dbo.failurecategory f ON f.failurecategoryid = coalesce(a.criticalfailurecategoryid, l.criticalfailurecategoryid)
+    LEFT JOIN dbo.assetmodel m ON m.assetmodelid = t.assetmodelid
+    CROSS JOIN LATERAL (SELECT coalesce(t.servicecontractid, a.servicecontractid, l.servicecontractid) AS servicecontractid) x
+    WHERE $1 IS NULL OR t.clientinvoiceid = $1
+$$;
+
+-- Silos/ClientInvoiceLine_AssetActivity (a statement's activity CSV)
+CREATE TYPE dbo."usp_getclientinvoiceline_assetactivity_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "clientinvoiceid" integer, "dispatchorderno" integer, "failurecategoryname" text, "hazardgroupname" text, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer, "servicecontractname" text, "serviceitemfullname" text, "smartmetergroupname" text, "clientprice" numeric, "certificatenotext" text);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_assetactivity"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_assetactivity_row" LANGUAGE sql STABLE AS $$
+    SELECT (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.assetmodelid), t.assetserialno,
+           (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid), t.clientinvoiceid, e.dispatchorderno,
+           e.failurecategoryname, (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = e.hazardgroupid),
+           (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid),
+           t.itemqty, t.linepriceexcvat, t.processeddate, t.salesorderno,
+           (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = e.servicecontractid), e.serviceitemname,
+           (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = e.smartmetergroupid), t.clientprice,
+           e.certificatenotext
+    FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($1) e ON e.clientinvoicelineid = t.clientinvoicelineid
+    ORDER BY t.clientinvoicelineid
+$$;
+
+-- Silos/ClientInvoiceLine_AssetStorage (a statement's storage CSV)
+CREATE TYPE dbo."usp_getclientinvoiceline_assetstorage_row" AS ("assetserialno" text, "clientinvoiceid" integer, "compositeenddate" date, "compositestartdate" date, "fromdate" date, "invoicelinetypename" text, "isrhd" boolean, "itemqty" integer, "laststocklocationname" text, "linepriceexcvat" numeric, "noofdays" integer, "todate" date, "clientprice" numeric, "lastassetstatusname" text, "ishazardousbatteryanddestructionapproved" boolean);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_assetstorage"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_assetstorage_row" LANGUAGE sql STABLE AS $$
+    SELECT t.assetserialno, t.clientinvoiceid, e.compositeenddate, e.compositestartdate, t.fromdate,
+           (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid), e.isrhd, t.itemqty,
+           e.stocklocationname, t.linepriceexcvat, e.noofdays, t.todate, t.clientprice, e.lastassetstatusname,
+           e.ishazardousbatteryanddestructionapproved
+    FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($1) e ON e.clientinvoicelineid = t.clientinvoicelineid
+    ORDER BY t.clientinvoicelineid
+$$;
+
+-- Silos/ClientInvoiceLine_CostPlusTransport (a statement's transport CSV)
+CREATE TYPE dbo."usp_getclientinvoiceline_costplustransport_row" AS ("clientinvoiceid" integer, "dispatchloadno" integer, "dispatchorderno" integer, "invoicelinetypename" text, "itemcost" numeric, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_costplustransport"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_costplustransport_row" LANGUAGE sql STABLE AS $$
+    SELECT t.clientinvoiceid, e.dispatchloadno, e.dispatchorderno,
+           (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid), t.itemcost,
+           t.itemqty, t.linepriceexcvat, t.processeddate, t.salesorderno
+    FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($1) e ON e.clientinvoicelineid = t.clientinvoicelineid
+    ORDER BY t.clientinvoicelineid
+$$;
+
+-- Silos/ClientInvoiceLine_ExportList (Invoiceable Activity's Export Breakdown to Excel): the lines of the breakdown's filters,
+-- as Silos/ClientInvoiceLine (260) applies them.
+CREATE TYPE dbo."usp_getclientinvoiceline_exportlist_row" AS ("assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "certificateno" integer, "clientid" integer, "clientinvoiceid" integer, "clientinvoicelinestatusname" text, "clientname" text, "clientpriceid" integer, "clientpriceref" text, "compositeenddate" date, "compositestartdate" date, "dispatchloadno" integer, "dispatchorderno" integer, "failurecode" text, "fromdate" date, "hazardgroupid" integer, "hazardgroupname" text, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "noofdays" integer, "processeddate" date, "processeddatetime" timestamp, "salesorderid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemname" text, "smartmetergroupid" integer, "smartmetergroupname" text, "stocklocationname" text, "stocktakeref" text, "todate" date, "trafficlightid" integer, "hasclientprice" boolean, "hasnoclientprice" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_exportlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "certificateno" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoiceid" integer DEFAULT NULL, "clientpriceid" integer DEFAULT NULL, "dispatchloadno" integer DEFAULT NULL, "dispatchorderno" integer DEFAULT NULL, "hazardgroupid" integer DEFAULT NULL, "hazardousbatteryconsignmentclientid" integer DEFAULT NULL, "invoicelinetypeid" integer DEFAULT NULL, "processeddate" date DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL, "smartmetergroupid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "hasclientprice" boolean DEFAULT NULL, "hasnoclientprice" boolean DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_exportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT t.assetmodelid, (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.assetmodelid), t.assetserialno,
+           t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid), e.certificateno, t.clientid,
+           t.clientinvoiceid, coalesce(t.clientinvoicelinestatusname, 'Missing Prices'),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.clientid), t.clientpriceid, t.clientpriceref,
+           e.compositeenddate, e.compositestartdate, e.dispatchloadno, e.dispatchorderno, e.failurecode, t.fromdate, e.hazardgroupid,
+           (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = e.hazardgroupid), t.hazardousbatteryconsignmentclientid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.hazardousbatteryconsignmentclientid), t.invoicelinetypeid,
+           (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid), t.itemqty, e.noofdays,
+           t.processeddate, t.processeddatetime, t.salesorderid, t.salesorderno, e.servicecontractid,
+           (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = e.servicecontractid), e.serviceitemname,
+           e.smartmetergroupid, (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = e.smartmetergroupid),
+           e.stocklocationname, t.stocktakeref, t.todate, t.trafficlightid, coalesce(t.hasclientprice, false),
+           NOT coalesce(t.hasclientprice, false), t.clientinvoicegroupid,
+           (SELECT x.clientinvoicegroupname FROM dbo.clientinvoicegroup x WHERE x.clientinvoicegroupid = t.clientinvoicegroupid)
+    FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($6) e ON e.clientinvoicelineid = t.clientinvoicelineid
+    WHERE ($1 IS NULL OR t.assetmodelid = $1)
+      AND ($2 IS NULL OR upper(t.assetserialno) = upper($2))
+      AND ($3 IS NULL OR t.assettypeid = $3)
+      AND ($4 IS NULL OR e.certificateno = $4)
+      AND ($5 IS NULL OR t.clientid = $5)
+      AND ($7 IS NULL OR t.clientpriceid = $7)
+      AND ($8 IS NULL OR e.dispatchloadno = $8)
+      AND ($9 IS NULL OR e.dispatchorderno = $9)
+      AND ($10 IS NULL OR e.hazardgroupid = $10)
+      AND ($11 IS NULL OR t.hazardousbatteryconsignmentclientid = $11)
+      AND ($12 IS NULL OR t.invoicelinetypeid = $12)
+      AND ($13 IS NULL OR t.processeddate = $13)
+      AND ($14 IS NULL OR t.salesorderid = $14)
+      AND ($15 IS NULL OR e.servicecontractid = $15)
+      AND ($16 IS NULL OR e.smartmetergroupid = $16)
+      AND ($17 IS NULL OR upper(e.stocklocationname) = upper($17))
+      AND (NOT coalesce($18, false) OR coalesce(t.hasclientprice, false))
+      AND (NOT coalesce($19, false) OR NOT coalesce(t.hasclientprice, false))
+      AND ($20 IS NULL OR t.clientinvoicegroupid = $20)
+    ORDER BY t.clientinvoicelineid
+$$;
