@@ -274,7 +274,7 @@ Public Class InvoicingTests
   End Sub
 
   ''' <summary>
-  ''' Client Statements/Invoices: an approved statement is complete and is the invoice, due after its client's credit days
+  ''' Client Statements/Invoices: a confirmed statement is past its approval warning after its client's days; an approved statement is complete and is the invoice, due after its client's credit days
   ''' with its client's footer and frequency; its journal holds its own amounts by nominal code; its lines are no longer
   ''' of a future version; an approval warning e-mail is listed with its type and when it went; the statement picker finds
   ''' it by its client's name.
@@ -291,6 +291,14 @@ Public Class InvoicingTests
     Dim statement = Invoice(dal, invoiceId)
     Assert.Equal({False, False}, {statement.Field(Of Boolean)("IsComplete"), statement.Field(Of Boolean)("IsInvoice")})
     Assert.True(dal.ClientInvoiceDebitLine.Get(CInt(dal.ClientInvoiceDebitLine_List.Get(invoiceId).Data.Rows(0)("ClientInvoiceDebitLineID"))).Data.Rows(0).Field(Of Boolean)("IsFutureVersion"))
+
+    ' confirmed, it waits for approval: past the client's warning days (none set on the other client)
+    OrdersData.Scalar(_db, "UPDATE dbo.Client SET StatementApprovalWarningDays = 0, StatementApprovalFinalLimitDays = 5 WHERE ClientID = @p0", clientId)
+    For Each id In {invoiceId, otherId}
+      Assert.True(dal.ClientInvoice_StatementConfirmed.Execute(id).Success)
+    Next
+    Assert.Equal({True, False}, {Invoice(dal, invoiceId).Field(Of Boolean)("IsStatementApprovalWarning"), Invoice(dal, invoiceId).Field(Of Boolean)("IsStatementApprovalExceeded")})
+    Assert.False(Invoice(dal, otherId).Field(Of Boolean)("IsStatementApprovalWarning"))
 
     Assert.True(dal.ClientInvoice_StatementApproved.Execute(invoiceId, 2, "Approved by phone").Success)
     Assert.True(dal.ClientInvoiceEmail.Save(Nothing, 1, invoiceId).Success)

@@ -128,8 +128,8 @@ RETURNS TABLE (iscomplete boolean, isinvoice boolean, invoiceduedate date, issta
                ismanufacturerclient boolean, clientinvoicefootertext text) LANGUAGE sql STABLE AS $$
     SELECT s.complete, s.complete AND NOT coalesce(c.isstatementcancelled, false),
            CASE WHEN s.complete THEN c.invoicedate + coalesce(k.creditdays, (SELECT g.clientinvoicedefaultcreditdays FROM dbo.config g LIMIT 1), 0) END,
-           s.awaiting AND current_date >= s.confirmed + k.statementapprovalwarningdays
-               AND NOT coalesce(current_date >= s.confirmed + k.statementapprovalfinallimitdays, false),
+           coalesce(s.awaiting AND current_date >= s.confirmed + k.statementapprovalwarningdays
+                    AND NOT coalesce(current_date >= s.confirmed + k.statementapprovalfinallimitdays, false), false),
            coalesce(s.awaiting AND current_date >= s.confirmed + k.statementapprovalfinallimitdays, false),
            s.awaiting AND coalesce((SELECT g.isclientinvoicefilegenerate FROM dbo.config g LIMIT 1), false)
                AND NOT EXISTS (SELECT 1 FROM dbo.clientinvoicefile f WHERE f.clientinvoiceid = c.clientinvoiceid AND f.ispdffile),
