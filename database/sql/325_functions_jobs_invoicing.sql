@@ -3,7 +3,8 @@
 
 -- Silos/ClientInvoice_List: the invoices of the filters given. FilterInvoiceStatusID is a ClientInvoiceStatus: -1 all
 -- not cancelled, -2 all not complete (sent, confirmed or cancelled); Statement Approval Warning (5) and Exceeded (6)
--- leave out the invoices already e-mailed about it (ClientInvoiceEmail type 1 and 2, as their e-mail jobs save).
+-- leave out the invoices already e-mailed about it (ClientInvoiceEmail type 1 and 2, as their e-mail jobs save). The frequency
+-- is the client's invoice frequency.
 CREATE TYPE dbo."usp_getclientinvoice_list_row" AS ("clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "fromdate" date, "invoicedate" date, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypeid" integer, "invoicetypename" text, "salesorderid" integer, "salesorderno" integer, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer, "clientinvoicegroupname" text, "invoiceref" text, "hasassetactivity" boolean, "hasassetstorage" boolean, "hascostplustransport" boolean, "hasmonthlyfee" boolean, "haspalletstorage" boolean, "accountmanageremailaddress" text, "accountmanageruserdisplayname" text, "hastonnedestroyed" boolean, "filterinvoicestatusid" integer, "totalpriceexcvat" numeric, "isemailinvoice" boolean);
 CREATE FUNCTION dbo."usp_getclientinvoice_list"("invoicedatefrom" date DEFAULT NULL, "invoicedateto" date DEFAULT NULL, "statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "invoiceref" text DEFAULT NULL, "filterinvoicestatusid" integer DEFAULT NULL, "invoicefromdate" date DEFAULT NULL, "invoicetodate" date DEFAULT NULL, "divisionid" integer DEFAULT NULL, "clientcostcentreid" integer DEFAULT NULL, "notinclientinvoicefiletypeid" integer DEFAULT NULL, "clientinvoicefiletypeid" integer DEFAULT NULL, "filterlist" text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
@@ -15,7 +16,7 @@ RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."clientid"),
            t."fromdate",
            t."invoicedate",
-           t."invoicefrequencyname",
+           coalesce(t."invoicefrequencyname", (SELECT f."invoicefrequencyname" FROM dbo."invoicefrequency" f JOIN dbo."client" k ON k."invoicefrequencyid" = f."invoicefrequencyid" WHERE k."clientid" = t."clientid")),
            t."invoicestatusname",
            t."invoicetypeid",
            (SELECT x."invoicetypename" FROM dbo."invoicetype" x WHERE x."invoicetypeid" = t."invoicetypeid"),
