@@ -1,5 +1,5 @@
--- Lists whose columns read what the generated forms (210) left empty (issue 40), and Client Price Updates' "Current?"
--- (issue 42). 210_functions_silos.sql leaves these procedures to this file.
+-- Lists whose columns read what the generated forms (210) left empty (issues 40, 42).
+-- 210_functions_silos.sql leaves these procedures to this file.
 
 -- Silos/Asset_Export (Assets' CSV): as the Assets list (244), the warehouse place and handling unit its cage stands in;
 -- the service type of its service contract.
