@@ -392,6 +392,8 @@ Public Class AssetFlowTests
     Assert.True(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISLABELCLIENTREQ))
     Assert.True(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISAUTODESTRUCTIONAPPROVEDONCHECKIN))
     Assert.True(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISMANUFACTUREYEARREQ))
+    ' the year it asks for can be chosen: the Year of Manufacture drop-down offers this year
+    Assert.Contains(Date.Today.Year, _dal.ManufactureYear.Get(True).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(Silos.ManufactureYear.Fields.MANUFACTUREYEAR)))
     Assert.True(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISSIMRECOVERYATDESTRUCTION))
     Assert.False(editor.Field(Of Boolean)(Silos.SalesOrderLine_CheckInEditor.Fields.ISBADGECLIENTREQ))
     Assert.Equal("MOD-1", editor.Field(Of String)(Silos.SalesOrderLine_CheckInEditor.Fields.MODULESERIALNO))

@@ -142,6 +142,11 @@ BEGIN
     WHERE t.assetstorageid = usp_SaveAssetStorage.AssetStorageID;
 END $$;
 
+-- The years of manufacture the Year of Manufacture drop-downs offer (no screen keeps them): 1980 to this year.
+INSERT INTO dbo.manufactureyear (manufactureyear, manufactureyeartext, isnotunknown)
+SELECT y, y::text, true FROM generate_series(1980, extract(year FROM current_date)::int) y
+WHERE NOT EXISTS (SELECT 1 FROM dbo.manufactureyear m WHERE m.manufactureyear = y);
+
 -- Silos/ManufactureYear (the Year of Manufacture drop-downs): each year as its text; IsNotUnknown keeps the known years.
 CREATE TYPE dbo."usp_getmanufactureyear_row" AS ("manufactureyear" integer, "manufactureyeartext" text, "isnotunknown" boolean);
 CREATE FUNCTION dbo.usp_GetManufactureYear(IsNotUnknown boolean DEFAULT NULL)
