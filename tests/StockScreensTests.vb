@@ -231,7 +231,8 @@ Public Class StockScreensTests
   ''' <summary>
   ''' Asset movements keep to their filters (issues 48, 49): a cage's Asset Movements tab lists what moved into and out of that
   ''' cage; Stocktake Details lists the move a re-sort made for the stocktake (of the place chosen) with the asset's stocktake
-  ''' status, and both name the stocktake; Asset Movements' CSV keeps to its To Stock Location, date and owner filters.
+  ''' status, and both name the stocktake (which counts it); Asset Movements' CSV and grid keep to their stock location, date, owner,
+  ''' warehouse and added-by filters.
   ''' </summary>
   <Fact>
   Public Sub AssetMovementsKeepToTheirCageStocktakeAndReportFilters()
@@ -265,6 +266,7 @@ Public Class StockScreensTests
     Assert.Equal({"MV2-" & tag, "Expected", "C" & cageA & " - L1"}, {resort.Field(Of String)(Silos.Movement_StocktakeList.Fields.ASSETSERIALNO), resort.Field(Of String)(Silos.Movement_StocktakeList.Fields.STOCKTAKEITEMSTATUSNAME), resort.Field(Of String)(Silos.Movement_StocktakeList.Fields.TOSTOCKLOCATIONFULLNAME)})
     Assert.Equal(placeB, resort.Field(Of Integer?)(Silos.Movement_StocktakeList.Fields.STOCKTAKESTOCKLOCATIONID))
     Assert.Equal(0, dal.Movement_StocktakeList.Get(stocktake, placeA).Data.Rows.Count)
+    Assert.Equal(1, dal.StockTake.Get(stocktake).Data.Rows(0).Field(Of Integer?)(Silos.StockTake.Fields.MOVEMENTCOUNT))
 
     Dim csv = GALROREN.Common.Helpers.CSVReportHelper.ExportMovement_List(Nothing, Nothing, client, client, Nothing, Nothing, Nothing, "C" & cageA, Date.Today, Date.Today, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
     Assert.False(csv.IsCriticalError, csv.CriticalErrorMessage)
@@ -273,6 +275,9 @@ Public Class StockScreensTests
     Assert.Contains("ST" & stocktake, lines(1))
     Assert.Equal(2, dal.Movement_ReportList.Get(AssetSerialNo:="MV1-" & tag).Data.Rows.Count)
     Assert.Equal(0, dal.Movement_ReportList.Get(AssetSerialNo:="MV1-" & tag, OwnerClientID:=NewClient(_db, "Other owner")).Data.Rows.Count)
+    Dim grid = dal.Movement_List.Get(FromLocationID:=locationId, AddedByUID:=CInt(RunSql(_db, "SELECT dbo.fn_CurrentDBUserID()")), FilterFromStockLocationName:="C" & cageA, CompositeOwnerClientID:=client).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({"MV1-" & tag, "C" & cageB & " - L1"}, {grid.Field(Of String)(Silos.Movement_List.Fields.ASSETSERIALNO), grid.Field(Of String)(Silos.Movement_List.Fields.TOSTOCKLOCATIONFULLNAME)})
+    Assert.Equal(0, dal.Movement_List.Get(FilterToStockLocationName:="C" & cageA, CompositeOwnerClientID:=NewClient(_db, "Other owner")).Data.Rows.Count)
   End Sub
 
   ''' <summary>

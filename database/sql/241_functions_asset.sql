@@ -6,7 +6,7 @@
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CalcTotals(salesorderlineid integer DEFAULT NULL, isovernight boolean DEFAULT NULL,
         dispatchorderid integer DEFAULT NULL, assetid integer DEFAULT NULL, isupdated boolean DEFAULT NULL, salesorderid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
-DECLARE l record; v_cage integer; v_layer integer; v_old integer; v_oldcage integer; v_instock boolean; v_orderno integer; v_arrival date;
+DECLARE l record; v_cage integer; v_layer integer; v_old integer; v_oldcage integer; v_instock boolean; v_orderno integer; v_arrival date; v_stocktake integer;
 BEGIN
     FOR l IN SELECT x.* FROM dbo.salesorderline x
              WHERE (x.salesorderlineid = $1 OR x.assetid = $4 OR x.salesorderid = $6 OR x.dispatchorderid = $3
@@ -29,16 +29,18 @@ BEGIN
                OR EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationid = v_layer AND s.isstocklayercomplete) THEN
                 RAISE EXCEPTION '*''% - L%'' is complete and takes no more assets', l.stockcagestocklocationname, l.stocklayerstocklocationname;
             END IF;
+            v_stocktake := (dbo.movement_stocktakeasset(l.assetid, localtimestamp)).stocktakeid; -- moved as scanned on a stocktake (423)
             INSERT INTO dbo.movement (assetid, salesorderlineid, salesorderid, movementtypeid, fromstocklocationfullname,
                     tostocklocationfullname, tostocklocationid, toparentstocklocationid, istostocklayer, stockcagestocklocationid,
                     assetserialno, assetmodelid, assettypeid, manufacturerid, consignmentclientid, servicecontractid, addeddatetime, salesorderno,
-                    addedbyuid, addedbyuserinitals, addedtext)
+                    addedbyuid, addedbyuserinitals, addedtext, stocktakeid, hasstocktakeid, stocktakeref)
             VALUES (l.assetid, l.salesorderlineid, l.salesorderid, CASE WHEN v_old IS NULL THEN 1 ELSE 2 END,
                     coalesce(dbo.stocklocation_fullname(v_old), (SELECT d.stocklocationname FROM dbo.stocklocation d
                         WHERE d.stocklocationid = l.deliverypalletstocklocationid)),
                     dbo.stocklocation_fullname(v_layer), v_layer, v_cage, true, v_cage, l.assetserialno, l.assetmodelid, l.assettypeid,
                     l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp, v_orderno,
-                    dbo.fn_CurrentDBUserID(), dbo.fn_CurrentUserInitials(), dbo.stocklocation_addedtext()); -- who moved it and when
+                    dbo.fn_CurrentDBUserID(), dbo.fn_CurrentUserInitials(), dbo.stocklocation_addedtext(), -- who moved it and when
+                    v_stocktake, CASE WHEN v_stocktake IS NOT NULL THEN 1 ELSE 0 END, (SELECT k.stocktakeref FROM dbo.stocktake k WHERE k.stocktakeid = v_stocktake));
         END IF;
         UPDATE dbo.asset a SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
             isinstock = v_instock, isstocklayer = v_layer IS NOT NULL, isallinstock = v_instock,

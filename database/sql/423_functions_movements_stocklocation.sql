@@ -107,34 +107,34 @@ RETURNS SETOF dbo."usp_getstocklocation_suggestedstockcagebyassetid_row" LANGUAG
     ORDER BY t."stocklocationid" DESC LIMIT 1
 $$;
 
--- Silos/Movement_ReportList: Stock Item Movements' (asset movements') CSV, for every filter of the list. What the movement row
--- does not hold is read from its asset and order line: the owner, return reason, model group, workflow, the asset's dispatch
--- order (Asset Dispatch Order No), the warehouse of its cage; the dispatch order of the pallet a move onto a dispatch layer
--- picked it on; the stocktake it was made for (dbo.movement_stocktakeasset). A From or To Stock Location name finds a cage's
--- layers too ("C5" finds "C5 - L1").
-CREATE TYPE dbo."usp_getmovement_reportlist_row" AS ("addedbyuid" integer, "addedbyuserinitals" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "chargeabledispatchorderid" integer, "chargeabledispatchorderno" text, "consignmentclientid" integer, "consignmentclientname" text, "dispatchorderid" integer, "dispatchorderno" integer, "filterfromstocklocationname" text, "filtertostocklocationname" text, "fromlocationid" integer, "fromstocklocationfullname" text, "manufacturerid" integer, "modelgroupname" text, "movementtypeid" integer, "movementtypename" text, "ownerclientid" integer, "ownerclientname" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "stocktakeref" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer);
-CREATE FUNCTION dbo."usp_getmovement_reportlist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "chargeabledispatchorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "filterfromstocklocationname" text DEFAULT NULL, "filtertostocklocationname" text DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getmovement_reportlist_row" LANGUAGE sql STABLE AS $$
-    SELECT m.addedbyuid, m.addedbyuserinitals, m.addeddatetime, m.assetmodelid,
-           (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = m.assetmodelid),
+-- Silos/Movement_List: Asset Movements' grid, for every filter of the list (its CSV, Movement_ReportList, is these rows). What
+-- the movement row does not hold is read from its asset and order line: the owner, return reason, model group, workflow, the
+-- asset's dispatch order (Asset Dispatch Order No), the warehouse of its cage; the dispatch order of the pallet a move onto a
+-- dispatch layer picked it on; the stocktake it was made for (dbo.movement_stocktakeasset). A From or To Stock Location name
+-- finds a cage's layers too ("C5" finds "C5 - L1").
+CREATE TYPE dbo."usp_getmovement_list_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "fromstocklocationfullname" text, "manufacturerid" integer, "modelgroupname" text, "movementid" integer, "movementtypeid" integer, "movementtypename" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "fromlocationid" integer, "chargeabledispatchorderid" integer, "chargeabledispatchorderno" text, "dispatchorderid" integer, "dispatchorderno" integer, "addeddatetime" timestamp, "addedbyuid" integer, "filterfromstocklocationname" text, "filtertostocklocationname" text, "addedbyuserinitals" text, "hasstocktakeid" integer, "stocktakeid" integer, "stocktakeref" text, "compositeownerclientid" integer, "compositeownerclientname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer);
+CREATE FUNCTION dbo."usp_getmovement_list"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "chargeabledispatchorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "filterfromstocklocationname" text DEFAULT NULL, "filtertostocklocationname" text DEFAULT NULL, "compositeownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_list_row" LANGUAGE sql STABLE AS $$
+    SELECT m.assetid, m.assetmodelid, (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = m.assetmodelid),
            m.assetserialno, m.assettypeid, (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = m.assettypeid),
-           m.chargeabledispatchorderid,
-           coalesce(m.chargeabledispatchorderno, (SELECT x."dispatchorderno"::text FROM dbo."dispatchorder" x WHERE x."dispatchorderid" = m.chargeabledispatchorderid)),
            m.consignmentclientid, (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = m.consignmentclientid),
-           m.dispatchorderid, (SELECT x."dispatchorderno" FROM dbo."dispatchorder" x WHERE x."dispatchorderid" = m.dispatchorderid),
-           $10, $11, m.fromlocationid, m.fromstocklocationfullname, m.manufacturerid,
+           m.fromstocklocationfullname, m.manufacturerid,
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = m.modelgroupid),
-           m.movementtypeid, (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = m.movementtypeid),
-           m.ownerclientid, (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = m.ownerclientid),
+           m.movementid, m.movementtypeid, (SELECT x."movementtypename" FROM dbo."movementtype" x WHERE x."movementtypeid" = m.movementtypeid),
            m.salesorderno, (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = m.servicecontractid),
-           m.tostocklocationfullname, m.stocktakeref, m.returnreasonid,
-           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = m.returnreasonid),
+           m.tostocklocationfullname, m.fromlocationid, m.chargeabledispatchorderid,
+           coalesce(m.chargeabledispatchorderno, (SELECT x."dispatchorderno"::text FROM dbo."dispatchorder" x WHERE x."dispatchorderid" = m.chargeabledispatchorderid)),
+           m.dispatchorderid, (SELECT x."dispatchorderno" FROM dbo."dispatchorder" x WHERE x."dispatchorderid" = m.dispatchorderid),
+           m.addeddatetime, m.addedbyuid, $13, $14, m.addedbyuserinitals, CASE WHEN m.stocktakeid IS NOT NULL THEN 1 ELSE 0 END, m.stocktakeid,
+           coalesce(m.stocktakeref, (SELECT k."stocktakeref" FROM dbo."stocktake" k WHERE k."stocktakeid" = m.stocktakeid)),
+           m.ownerclientid, (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = m.ownerclientid),
+           m.returnreasonid, (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = m.returnreasonid),
            m.modelgroupid, m.workflowtypeid, (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = m.workflowtypeid),
            m.servicecontractid
-    FROM (SELECT t."movementid", t."addedbyuid", t."addedbyuserinitals", t."addeddatetime", t."assetmodelid", t."assetserialno",
+    FROM (SELECT t."movementid", t."assetid", t."addedbyuid", t."addedbyuserinitals", t."addeddatetime", t."assetmodelid", t."assetserialno",
                  t."assettypeid", t."chargeabledispatchorderno", t."consignmentclientid",
                  t."fromstocklocationfullname", t."manufacturerid", t."movementtypeid", t."salesorderno", t."servicecontractid",
-                 t."tostocklocationfullname",
+                 t."tostocklocationfullname", t."stocktakeref",
                  coalesce(t."ownerclientid", t."compositeownerclientid", a."compositeownerclientid", a."ownerclientid") AS ownerclientid,
                  coalesce(t."returnreasonid", a."returnreasonid") AS returnreasonid, coalesce(t."modelgroupid", a."modelgroupid") AS modelgroupid,
                  coalesce(t."workflowtypeid", a."workflowtypeid") AS workflowtypeid,
@@ -142,25 +142,41 @@ RETURNS SETOF dbo."usp_getmovement_reportlist_row" LANGUAGE sql STABLE AS $$
                  coalesce(t."dispatchorderid", (SELECT p."dispatchorderid" FROM dbo."stocklocation" y JOIN dbo."stocklocation" p
                      ON p."stocklocationid" = y."parentstocklocationid" WHERE y."stocklocationid" = t."tostocklocationid" AND y."stocklocationtypeid" = 9)) AS dispatchorderid,
                  coalesce(t."fromlocationid", c."locationid", a."locationid") AS fromlocationid,
-                 coalesce(t."stocktakeref", (SELECT k."stocktakeref" FROM dbo."stocktake" k
-                     WHERE k."stocktakeid" = (dbo.movement_stocktakeasset(t."assetid", t."addeddatetime")).stocktakeid)) AS stocktakeref
+                 coalesce(t."stocktakeid", (dbo.movement_stocktakeasset(t."assetid", t."addeddatetime")).stocktakeid) AS stocktakeid
           FROM dbo."movement" t
           LEFT JOIN dbo."asset" a ON a."assetid" = t."assetid"
           LEFT JOIN dbo."salesorderline" l ON l."salesorderlineid" = t."salesorderlineid"
           LEFT JOIN dbo."stocklocation" c ON c."stocklocationid" = t."stockcagestocklocationid") m
     WHERE ($1 IS NULL OR m.addeddatetime::date >= $1) AND ($2 IS NULL OR m.addeddatetime::date <= $2)
-      AND ($3 IS NULL OR m.addedbyuid = $3) AND ($4 IS NULL OR m.assetmodelid = $4)
-      AND (nullif(btrim($5), '') IS NULL OR upper(m.assetserialno) = upper(btrim($5))) AND ($6 IS NULL OR m.assettypeid = $6)
-      AND ($7 IS NULL OR m.chargeabledispatchorderid = $7) AND ($8 IS NULL OR m.consignmentclientid = $8)
-      AND ($9 IS NULL OR m.dispatchorderid = $9)
-      AND (nullif(btrim($10), '') IS NULL OR upper(m.fromstocklocationfullname) = upper(btrim($10))
-           OR upper(m.fromstocklocationfullname) LIKE upper(btrim($10)) || ' - L%')
-      AND (nullif(btrim($11), '') IS NULL OR upper(m.tostocklocationfullname) = upper(btrim($11))
-           OR upper(m.tostocklocationfullname) LIKE upper(btrim($11)) || ' - L%')
-      AND ($12 IS NULL OR m.fromlocationid = $12) AND ($13 IS NULL OR m.manufacturerid = $13) AND ($14 IS NULL OR m.movementtypeid = $14)
+      AND ($12 IS NULL OR m.addedbyuid = $12) AND ($3 IS NULL OR m.assetmodelid = $3)
+      AND (nullif(btrim($4), '') IS NULL OR upper(m.assetserialno) = upper(btrim($4))) AND ($5 IS NULL OR m.assettypeid = $5)
+      AND ($10 IS NULL OR m.chargeabledispatchorderid = $10) AND ($6 IS NULL OR m.consignmentclientid = $6)
+      AND ($11 IS NULL OR m.dispatchorderid = $11)
+      AND (nullif(btrim($13), '') IS NULL OR upper(m.fromstocklocationfullname) = upper(btrim($13))
+           OR upper(m.fromstocklocationfullname) LIKE upper(btrim($13)) || ' - L%')
+      AND (nullif(btrim($14), '') IS NULL OR upper(m.tostocklocationfullname) = upper(btrim($14))
+           OR upper(m.tostocklocationfullname) LIKE upper(btrim($14)) || ' - L%')
+      AND ($9 IS NULL OR m.fromlocationid = $9) AND ($7 IS NULL OR m.manufacturerid = $7) AND ($8 IS NULL OR m.movementtypeid = $8)
       AND ($15 IS NULL OR m.ownerclientid = $15) AND ($16 IS NULL OR m.returnreasonid = $16) AND ($17 IS NULL OR m.modelgroupid = $17)
       AND ($18 IS NULL OR m.workflowtypeid = $18) AND ($19 IS NULL OR m.servicecontractid = $19)
     ORDER BY m.movementid
+$$;
+
+-- Silos/Movement_ReportList: Asset Movements' CSV: the grid's rows (usp_getmovement_list) for the same filters.
+CREATE TYPE dbo."usp_getmovement_reportlist_row" AS ("addedbyuid" integer, "addedbyuserinitals" text, "addeddatetime" timestamp, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "chargeabledispatchorderid" integer, "chargeabledispatchorderno" text, "consignmentclientid" integer, "consignmentclientname" text, "dispatchorderid" integer, "dispatchorderno" integer, "filterfromstocklocationname" text, "filtertostocklocationname" text, "fromlocationid" integer, "fromstocklocationfullname" text, "manufacturerid" integer, "modelgroupname" text, "movementtypeid" integer, "movementtypename" text, "ownerclientid" integer, "ownerclientname" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "stocktakeref" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer);
+CREATE FUNCTION dbo."usp_getmovement_reportlist"("addedfromdate" date DEFAULT NULL, "addedtodate" date DEFAULT NULL, "addedbyuid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "chargeabledispatchorderid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "filterfromstocklocationname" text DEFAULT NULL, "filtertostocklocationname" text DEFAULT NULL, "fromlocationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "movementtypeid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getmovement_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT m.addedbyuid, m.addedbyuserinitals, m.addeddatetime, m.assetmodelid, m.assetmodelname, m.assetserialno, m.assettypeid, m.assettypename,
+           m.chargeabledispatchorderid, m.chargeabledispatchorderno, m.consignmentclientid, m.consignmentclientname, m.dispatchorderid,
+           m.dispatchorderno, m.filterfromstocklocationname, m.filtertostocklocationname, m.fromlocationid, m.fromstocklocationfullname,
+           m.manufacturerid, m.modelgroupname, m.movementtypeid, m.movementtypename, m.compositeownerclientid, m.compositeownerclientname,
+           m.salesorderno, m.servicecontractname, m.tostocklocationfullname, m.stocktakeref, m.returnreasonid, m.returnreasonname,
+           m.modelgroupid, m.workflowtypeid, m.workflowtypename, m.servicecontractid
+    FROM dbo.usp_getmovement_list(addedfromdate => $1, addedtodate => $2, addedbyuid => $3, assetmodelid => $4, assetserialno => $5,
+         assettypeid => $6, chargeabledispatchorderid => $7, consignmentclientid => $8, dispatchorderid => $9,
+         filterfromstocklocationname => $10, filtertostocklocationname => $11, fromlocationid => $12, manufacturerid => $13,
+         movementtypeid => $14, compositeownerclientid => $15, returnreasonid => $16, modelgroupid => $17, workflowtypeid => $18,
+         servicecontractid => $19) m
 $$;
 
 -- Silos/Movement_StockCageAssetList: Stock Cage Details' asset movements, into the cage or out of it (the cage its previous
