@@ -272,6 +272,9 @@ Public Class DispatchTests
     Dim palletId = pallet.Field(Of Integer)("DispatchPalletStockLocationID")
     Dim picked = dal.SalesOrderLine_DispatchLayerStockLocationID.Execute("1", pallet.Field(Of String)("DispatchPalletStockLocationName"), Nothing, lineId, dispatchOrderId, Nothing, Nothing, Nothing, Nothing)
     Assert.True(picked.Success, picked.ErrorMessage)
+    ' the pick is the order's movement: its Processed tab lists it and its View Movement shows
+    Assert.Equal(serial, dal.Movement_DispatchOrderProcessedList.Get(False, False, Nothing, dispatchOrderId).Data.Rows(0).Field(Of String)("AssetSerialNo"))
+    Assert.True(dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of Boolean)("HasMovement"))
     ' The pallet's label names the order's client, dispatch-to client and address; its layer grid names layer 1 with the asset.
     Dim label = dal.StockLocation_DispatchPalletLabel.Get(palletId).Data.Rows(0)
     Assert.Equal({clientName, clientName, "9 Quay Street, Hull, HU2 2BB"}, {label.Field(Of String)("CompositeConsignmentClientName"), label.Field(Of String)("DispatchToClientName"), label.Field(Of String)("DispatchToShortAddress")})

@@ -311,6 +311,22 @@ BEGIN
     WHERE s.stocklocationid = $1;
 END $$;
 
+-- A picked line's move onto its dispatch pallet's layer, for its dispatch order (Dispatch Order Picking's Processed tab,
+-- the order's View Movement, the pallet's movements).
+CREATE FUNCTION dbo.SalesOrderLine_PickMovement(l dbo.salesorderline) RETURNS void LANGUAGE sql AS $$
+    INSERT INTO dbo.movement (assetid, salesorderlineid, salesorderid, movementtypeid, fromstocklocationfullname, tostocklocationfullname,
+            tostocklocationid, toparentstocklocationid, istodispatchlayer, assetserialno, assetmodelid, assettypeid, manufacturerid,
+            consignmentclientid, servicecontractid, addeddatetime, addedbyuid, addedbyuserinitals, addedtext, dispatchorderid)
+    SELECT l.assetid, l.salesorderlineid, l.salesorderid, 2, dbo.stocklocation_fullname(l.stocklayerstocklocationid),
+           dbo.stocklocation_fullname(y.stocklocationid), y.stocklocationid, p.stocklocationid, true, l.assetserialno, l.assetmodelid,
+           l.assettypeid, l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp, dbo.fn_CurrentDBUserID(),
+           dbo.fn_CurrentUserInitials(), dbo.stocklocation_addedtext(), l.dispatchorderid
+    FROM dbo.stocklocation p
+    LEFT JOIN dbo.stocklocation y ON y.parentstocklocationid = p.stocklocationid AND y.stocklocationtypeid = 9
+                                 AND y.stocklocationname = l.dispatchlayerstocklocationname
+    WHERE p.stocklocationtypeid = 8 AND upper(p.stocklocationname) = upper(l.dispatchpalletstocklocationname)
+$$;
+
 -- Picking onto a dispatch pallet: the order's assets of a stock cage, or one asset onto a pallet's layer.
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_DispatchPalletStockLocationID(DispatchOrderID integer DEFAULT NULL,
         DispatchPalletStockLocationName text DEFAULT NULL, LocationID integer DEFAULT NULL, StockCageStockLocationID integer DEFAULT NULL)
@@ -332,6 +348,9 @@ BEGIN
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The stock cage holds no assets of this dispatch order to pick';
     END IF;
+    PERFORM dbo.SalesOrderLine_PickMovement(l) FROM dbo.salesorderline l
+    WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid = 2 AND upper(l.dispatchpalletstocklocationname) = upper(btrim($2))
+      AND NOT EXISTS (SELECT 1 FROM dbo.movement m WHERE m.salesorderlineid = l.salesorderlineid AND m.dispatchorderid = $1);
     PERFORM dbo.usp_ProcessDispatchOrder_CalcTotals($1);
 END $$;
 
@@ -351,6 +370,7 @@ BEGIN
         dispatchlayerstocklocationname = $1,
         dispatchlayerstocklocationfullname = upper(btrim($2)) || coalesce(' - L' || $1, '')
     WHERE x.salesorderlineid = $4;
+    PERFORM dbo.SalesOrderLine_PickMovement(x) FROM dbo.salesorderline x WHERE x.salesorderlineid = $4;
     StockLocationStatusID := 10;
     PERFORM dbo.usp_ProcessDispatchOrder_CalcTotals($5);
 END $$;
