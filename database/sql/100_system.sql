@@ -15,6 +15,11 @@ CREATE FUNCTION dbo.fn_CurrentUserInitials() RETURNS text LANGUAGE sql STABLE AS
     SELECT u.UserInitials FROM dbo.DBUser u WHERE u.DBUserID = dbo.fn_CurrentDBUserID()
 $$;
 
+-- The who/when text the lists show (Added By, Last Updated By, Created By): the user's initials and the date and time.
+CREATE FUNCTION dbo.SavedByText() RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+$$;
+
 -- ---------------------------------------------------------------------------------------------------
 -- Initialisation
 -- ---------------------------------------------------------------------------------------------------

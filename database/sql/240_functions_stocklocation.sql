@@ -45,12 +45,6 @@ CREATE FUNCTION dbo.stocklocation_calctotals(stockcageid integer) RETURNS void L
     WHERE s.stocklocationid = $1;
 $$;
 
--- Who added a stock location and when ("Created By"): the user's initials and the date and time.
-CREATE FUNCTION dbo.stocklocation_addedtext() RETURNS text LANGUAGE sql STABLE AS $$
-    SELECT concat_ws(' ', dbo.fn_CurrentUserInitials(),
-                     to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
-$$;
-
 -- A new cage with its layers, in the warehouse place or handling unit named.
 CREATE FUNCTION dbo.stocklocation_addstockcage(locationid integer, layercount integer, parentname text) RETURNS integer
 LANGUAGE plpgsql AS $$
@@ -67,7 +61,7 @@ BEGIN
             hasasset, stocklocationstatusid, addeddatetime, ismoveable)
     VALUES (3, true, $1, $2, $2, v_parent, true, false, false, true, false, 0, true, true, false, 4, localtimestamp, true)
     RETURNING s.stocklocationid INTO v_id;
-    UPDATE dbo.stocklocation s SET stocklocationno = v_id, stockcagestocklocationid = v_id, addedtext = dbo.stocklocation_addedtext(),
+    UPDATE dbo.stocklocation s SET stocklocationno = v_id, stockcagestocklocationid = v_id, addedtext = dbo.SavedByText(),
         parentstocklocationname = p.stocklocationname, isparenthandlingunit = coalesce(p.stocklocationtypeid = 7, false),
         handlingunitstocklocationid = CASE WHEN p.stocklocationtypeid = 7 THEN p.stocklocationid END,
         stocklocationstocklocationid = CASE WHEN p.stocklocationtypeid = 7 THEN p.parentstocklocationid ELSE p.stocklocationid END
@@ -230,7 +224,7 @@ BEGIN
         VALUES (7, true, $1, coalesce($3, false), NOT coalesce($3, false), $4, $5, true, false, 4, localtimestamp, true)
         RETURNING s.stocklocationid INTO v_id;
         UPDATE dbo.stocklocation s SET stocklocationno = s.stocklocationid, handlingunitstocklocationid = s.stocklocationid,
-            addedtext = dbo.stocklocation_addedtext()
+            addedtext = dbo.SavedByText()
         WHERE s.stocklocationid = v_id;
         usp_ProcessStockLocation_BatchAddHandlingUnit.handlingunitstocklocationid := coalesce(usp_ProcessStockLocation_BatchAddHandlingUnit.handlingunitstocklocationid, v_id);
     END LOOP;

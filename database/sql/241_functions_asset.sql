@@ -39,7 +39,7 @@ BEGIN
                         WHERE d.stocklocationid = l.deliverypalletstocklocationid)),
                     dbo.stocklocation_fullname(v_layer), v_layer, v_cage, true, v_cage, l.assetserialno, l.assetmodelid, l.assettypeid,
                     l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp, v_orderno,
-                    dbo.fn_CurrentDBUserID(), dbo.fn_CurrentUserInitials(), dbo.stocklocation_addedtext(), -- who moved it and when
+                    dbo.fn_CurrentDBUserID(), dbo.fn_CurrentUserInitials(), dbo.SavedByText(), -- who moved it and when
                     v_stocktake, CASE WHEN v_stocktake IS NOT NULL THEN 1 ELSE 0 END, (SELECT k.stocktakeref FROM dbo.stocktake k WHERE k.stocktakeid = v_stocktake));
         END IF;
         UPDATE dbo.asset a SET stockcagestocklocationid = v_cage, stocklayerstocklocationid = v_layer,
@@ -164,7 +164,7 @@ BEGIN
     END IF;
     INSERT INTO dbo.assetstorage (salesorderlineid, assetid, startdate, stockcagestocklocationid, stockcagestocklocationname, locationid, addedtext)
     SELECT x.salesorderlineid, x.assetid, current_date, x.stockcagestocklocationid, x.stockcagestocklocationname, x.locationid,
-           concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')) -- who started it and when
+           dbo.SavedByText() -- who started it and when
     FROM dbo.salesorderline x
     WHERE (x.salesorderlineid = $1 OR ($1 IS NULL AND x.stockcagestocklocationid = v_cage AND x.isinstock))
       AND NOT coalesce(x.isinstorage, false);
@@ -184,7 +184,7 @@ BEGIN
         RAISE EXCEPTION '*Stock Cage ''%'' does not exist', $3;
     END IF;
     UPDATE dbo.assetstorage s SET enddate = current_date, assetstoragedays = current_date - s.startdate,
-        lastupdatedtext = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+        lastupdatedtext = dbo.SavedByText()
     WHERE s.enddate IS NULL AND (s.salesorderlineid = $1 OR ($1 IS NULL AND s.salesorderlineid IN
         (SELECT x.salesorderlineid FROM dbo.salesorderline x WHERE x.stockcagestocklocationid = v_cage)));
     GET DIAGNOSTICS assetcount = ROW_COUNT;

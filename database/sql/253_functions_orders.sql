@@ -78,7 +78,7 @@ BEGIN
         WHERE t.salesorderloadid = $6;
     END IF;
     -- who saved it last and when (the Consignment Loads list's Last Updated)
-    UPDATE dbo.salesorderload t SET lastupdatedtext = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    UPDATE dbo.salesorderload t SET lastupdatedtext = dbo.SavedByText()
     WHERE t.salesorderloadid = usp_SaveSalesOrderLoad.SalesOrderLoadID;
 END $$;
 
@@ -96,9 +96,9 @@ BEGIN
     IF $2 IS NULL OR $2 = 0 THEN
         INSERT INTO dbo.dispatchload AS t (dispatchdate, drivername, haulierid, loadtypeid, notes, vehiclereg, haulierbookingref,
                 ischargeable, filterdispatchloadstatusid, trafficlightid, isallopen, dispatchpalletcount,
-                dispatchloadstatusname)
+                dispatchloadstatusname, addedtext)
         VALUES ($1, $3, $4, $5, $6, $7, $8, coalesce($9, false), 1, 2, true, 0,
-                (SELECT s.dispatchloadstatusname FROM dbo.dispatchloadstatus s WHERE s.dispatchloadstatusid = 1))
+                (SELECT s.dispatchloadstatusname FROM dbo.dispatchloadstatus s WHERE s.dispatchloadstatusid = 1), dbo.SavedByText())
         RETURNING t.dispatchloadid INTO DispatchLoadID;
         UPDATE dbo.dispatchload t SET dispatchloadno = t.dispatchloadid, dispatchloadnotext = 'DL' || lpad(t.dispatchloadid::text, 6, '0')
         WHERE t.dispatchloadid = usp_SaveDispatchLoad.DispatchLoadID;

@@ -320,7 +320,7 @@ CREATE FUNCTION dbo.SalesOrderLine_PickMovement(l dbo.salesorderline) RETURNS vo
     SELECT l.assetid, l.salesorderlineid, l.salesorderid, 2, dbo.stocklocation_fullname(l.stocklayerstocklocationid),
            dbo.stocklocation_fullname(y.stocklocationid), y.stocklocationid, p.stocklocationid, true, l.assetserialno, l.assetmodelid,
            l.assettypeid, l.manufacturerid, l.consignmentclientid, l.servicecontractid, localtimestamp, dbo.fn_CurrentDBUserID(),
-           dbo.fn_CurrentUserInitials(), dbo.stocklocation_addedtext(), l.dispatchorderid
+           dbo.fn_CurrentUserInitials(), dbo.SavedByText(), l.dispatchorderid
     FROM dbo.stocklocation p
     LEFT JOIN dbo.stocklocation y ON y.parentstocklocationid = p.stocklocationid AND y.stocklocationtypeid = 9
                                  AND y.stocklocationname = l.dispatchlayerstocklocationname

@@ -484,10 +484,10 @@ BEGIN
             clientprice, iscurrent, trafficlightid, lastupdatedtext)
     SELECT i.clientpriceid, i.clientid, i.invoicelinetypeid, i.assettypeid, i.assetmodelid, $4, i.markuppercent,
            round((i.clientprice + coalesce($5, 0)) * (1 + coalesce($6, 0) / 100), 2), $4 <= current_date, 1,
-           concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+           dbo.SavedByText()
     FROM dbo.clientpriceitem i WHERE i.clientpriceitemid = ANY (v_ids);
     UPDATE dbo.clientpriceitem i SET todate = $4 - 1, iscurrent = ($4 > current_date),
-        lastupdatedtext = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+        lastupdatedtext = dbo.SavedByText()
     WHERE i.clientpriceitemid = ANY (v_ids);
     ClientPriceItemCount := cardinality(v_ids);
 END $$;

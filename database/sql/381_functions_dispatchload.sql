@@ -2,10 +2,8 @@
 -- assets put on it and its dispatch orders; open (IsAllOpen) until dispatched or cancelled.
 -- 210_functions_silos.sql leaves this procedure to this file.
 
--- Who added the load and when (its "Added:"): the row takes them as usp_SaveDispatchLoad inserts it.
+-- Who added the load and when (its "Added:"), written by usp_SaveDispatchLoad (253) as it inserts the row.
 ALTER TABLE dbo.dispatchload ADD COLUMN IF NOT EXISTS addedtext text;
-ALTER TABLE dbo.dispatchload ALTER COLUMN addedtext
-    SET DEFAULT concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'));
 
 CREATE TYPE dbo."usp_getdispatchload_row" AS ("dispatchdate" date, "dispatchloadid" integer, "drivername" text, "haulierid" integer, "loadtypeid" integer, "notes" text, "vehiclereg" text, "addedtext" text, "cancelledtext" text, "dispatchedtext" text, "dispatchloadstatusname" text, "dispatchpalletcount" integer, "trafficlightid" integer, "haulierbookingref" text, "dispatchloadnotext" text, "assetcount" integer, "isallopen" boolean, "dispatchloadordercount" integer, "ischargeable" boolean);
 CREATE FUNCTION dbo.usp_GetDispatchLoad(DispatchLoadID integer DEFAULT NULL)

@@ -99,7 +99,7 @@ BEGIN
     ELSE
         UPDATE dbo."nominalcode" AS t SET "isactive" = coalesce($1, false), "nominalcode" = $2, "nominalname" = $4 WHERE t."nominalcodeid" = $3;
     END IF;
-    UPDATE dbo."nominalcode" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    UPDATE dbo."nominalcode" AS t SET "lastupdatedtext" = dbo.SavedByText()
     WHERE t."nominalcodeid" = "usp_savenominalcode"."nominalcodeid";
 END $$;
 

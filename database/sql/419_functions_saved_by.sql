@@ -7,11 +7,11 @@ LANGUAGE plpgsql AS $$
 #variable_conflict use_column
 BEGIN
     IF $3 IS NULL OR $3 = 0 THEN
-        INSERT INTO dbo."templatefile" AS t ("filerefid", "templatedesc", "templatename", "addedtext") VALUES ($1, $2, $4, concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))) RETURNING t."templatefileid" INTO "usp_savetemplatefile"."templatefileid";
+        INSERT INTO dbo."templatefile" AS t ("filerefid", "templatedesc", "templatename", "addedtext") VALUES ($1, $2, $4, dbo.SavedByText()) RETURNING t."templatefileid" INTO "usp_savetemplatefile"."templatefileid";
     ELSE
         UPDATE dbo."templatefile" AS t SET "filerefid" = $1, "templatedesc" = $2, "templatename" = $4 WHERE t."templatefileid" = $3;
     END IF;
-    UPDATE dbo."templatefile" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    UPDATE dbo."templatefile" AS t SET "lastupdatedtext" = dbo.SavedByText()
     WHERE t."templatefileid" = "usp_savetemplatefile"."templatefileid";
 END $$;
 
@@ -25,7 +25,7 @@ BEGIN
     ELSE
         UPDATE dbo."clientpriceitem" AS t SET "clientprice" = $1, "clientpriceid" = $2, "fromdate" = $4, "markuppercent" = $5, "clientid" = $6, "invoicelinetypeid" = $7, "assettypeid" = $8 WHERE t."clientpriceitemid" = $3;
     END IF;
-    UPDATE dbo."clientpriceitem" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    UPDATE dbo."clientpriceitem" AS t SET "lastupdatedtext" = dbo.SavedByText()
     WHERE t."clientpriceitemid" = "usp_saveclientpriceitem"."clientpriceitemid";
 END $$;
 
@@ -39,6 +39,6 @@ BEGIN
     ELSE
         UPDATE dbo."clientinvoicegroup" AS t SET "clientid" = $1, "clientinvoicegroupname" = $3, "description" = $4, "isactive" = coalesce($5, false) WHERE t."clientinvoicegroupid" = $2;
     END IF;
-    UPDATE dbo."clientinvoicegroup" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    UPDATE dbo."clientinvoicegroup" AS t SET "lastupdatedtext" = dbo.SavedByText()
     WHERE t."clientinvoicegroupid" = "usp_saveclientinvoicegroup"."clientinvoicegroupid";
 END $$;

@@ -132,13 +132,13 @@ LANGUAGE plpgsql AS $$
 BEGIN
     IF $1 IS NULL OR $1 = 0 THEN
         INSERT INTO dbo.assetstorage AS t (salesorderlineid, addedtext, assetid, locationid, stockcagestocklocationid, stockcagestocklocationname)
-        SELECT $3, concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')), x.assetid, x.locationid,
+        SELECT $3, dbo.SavedByText(), x.assetid, x.locationid,
                x.stockcagestocklocationid, x.stockcagestocklocationname
         FROM (SELECT 1) one LEFT JOIN dbo.salesorderline x ON x.salesorderlineid = $3
         RETURNING t.assetstorageid INTO usp_SaveAssetStorage.AssetStorageID;
     END IF;
     UPDATE dbo.assetstorage AS t SET enddate = $2, salesorderlineid = $3, startdate = $4, assetstoragedays = $2 - $4,
-        lastupdatedtext = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+        lastupdatedtext = dbo.SavedByText()
     WHERE t.assetstorageid = usp_SaveAssetStorage.AssetStorageID;
 END $$;
 
@@ -195,7 +195,7 @@ BEGIN
     ELSE
         UPDATE dbo.clientassetmodel AS t SET assetmodelid = $1, clientid = $3, maxassetperstocklayer = $4 WHERE t.clientassetmodelid = $2;
     END IF;
-    UPDATE dbo.clientassetmodel AS t SET lastupdatedtext = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')),
+    UPDATE dbo.clientassetmodel AS t SET lastupdatedtext = dbo.SavedByText(),
         assettypeid = (SELECT m.assettypeid FROM dbo.assetmodel m WHERE m.assetmodelid = t.assetmodelid)
     WHERE t.clientassetmodelid = usp_SaveClientAssetModel.ClientAssetModelID;
 END $$;

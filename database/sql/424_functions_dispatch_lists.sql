@@ -179,7 +179,7 @@ BEGIN
     ELSE
         UPDATE dbo."dispatchloadorder" AS t SET "dispatchloadid" = $1, "dispatchorderid" = $3, "transportcost" = $4 WHERE t."dispatchloadorderid" = $2;
     END IF;
-    UPDATE dbo."dispatchloadorder" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    UPDATE dbo."dispatchloadorder" AS t SET "lastupdatedtext" = dbo.SavedByText()
     WHERE t."dispatchloadorderid" = "usp_savedispatchloadorder"."dispatchloadorderid";
 END $$;
 
@@ -213,7 +213,7 @@ BEGIN
     ELSE
         UPDATE dbo."dispatchorderfile" AS t SET "dispatchorderid" = $2, "filerefid" = $3 WHERE t."dispatchorderfileid" = $1;
     END IF;
-    UPDATE dbo."dispatchorderfile" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    UPDATE dbo."dispatchorderfile" AS t SET "lastupdatedtext" = dbo.SavedByText()
     WHERE t."dispatchorderfileid" = "usp_savedispatchorderfile"."dispatchorderfileid";
 END $$;
 
@@ -227,7 +227,7 @@ BEGIN
     ELSE
         UPDATE dbo."dispatchorderassettype" AS t SET "assetmodelid" = $1, "assettypeid" = $2, "dispatchorderid" = $4, "maxassetcount" = $5 WHERE t."dispatchorderassettypeid" = $3;
     END IF;
-    UPDATE dbo."dispatchorderassettype" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    UPDATE dbo."dispatchorderassettype" AS t SET "lastupdatedtext" = dbo.SavedByText()
     WHERE t."dispatchorderassettypeid" = "usp_savedispatchorderassettype"."dispatchorderassettypeid";
 END $$;
 

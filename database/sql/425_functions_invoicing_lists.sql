@@ -84,7 +84,7 @@ BEGIN
     ELSE
         UPDATE dbo."vatrate" AS t SET "fromdate" = $1, "vatrate" = $2, "vattypeid" = $4 WHERE t."vatrateid" = $3;
     END IF;
-    UPDATE dbo."vatrate" AS t SET "lastupdatedtext" = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    UPDATE dbo."vatrate" AS t SET "lastupdatedtext" = dbo.SavedByText()
     WHERE t."vatrateid" = "usp_savevatrate"."vatrateid";
 END $$;
 
@@ -293,7 +293,7 @@ LANGUAGE plpgsql AS $$
 BEGIN
     IF $1 IS NULL OR $1 = 0 THEN
         INSERT INTO dbo."clientinvoiceemail" AS t ("clientinvoiceemailtypeid", "clientinvoiceid", "senttext")
-        VALUES ($2, $3, concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')))
+        VALUES ($2, $3, dbo.SavedByText())
         RETURNING t."clientinvoiceemailid" INTO "usp_saveclientinvoiceemail"."clientinvoiceemailid";
     ELSE
         UPDATE dbo."clientinvoiceemail" AS t SET "clientinvoiceemailtypeid" = $2, "clientinvoiceid" = $3 WHERE t."clientinvoiceemailid" = $1;

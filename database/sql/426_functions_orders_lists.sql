@@ -175,7 +175,7 @@ BEGIN
     ELSE
         UPDATE dbo.salesorderfile AS t SET filerefid = $1, salesorderid = $3 WHERE t.salesorderfileid = $2;
     END IF;
-    UPDATE dbo.salesorderfile AS t SET lastupdatedtext = concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
+    UPDATE dbo.salesorderfile AS t SET lastupdatedtext = dbo.SavedByText()
     WHERE t.salesorderfileid = "usp_savesalesorderfile"."salesorderfileid";
 END $$;
 
@@ -195,7 +195,7 @@ LANGUAGE plpgsql AS $$
 BEGIN
     IF $2 IS NULL OR $2 = 0 THEN
         INSERT INTO dbo.repatassetactionfile AS t (filerefid, repatassetactionid, addedtext)
-        VALUES ($1, $3, concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')))
+        VALUES ($1, $3, dbo.SavedByText())
         RETURNING t.repatassetactionfileid INTO "usp_saverepatassetactionfile"."repatassetactionfileid";
     ELSE
         UPDATE dbo.repatassetactionfile AS t SET filerefid = $1, repatassetactionid = $3 WHERE t.repatassetactionfileid = $2;
@@ -220,7 +220,7 @@ BEGIN
     DELETE FROM dbo.salesorderassettype t WHERE t.salesorderid = $3 AND t.assettypeid = $1;
     IF coalesce($4, false) THEN
         INSERT INTO dbo.salesorderassettype (salesorderid, assettypeid, isselected, lastupdatedtext)
-        VALUES ($3, $1, true, concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')));
+        VALUES ($3, $1, true, dbo.SavedByText());
     END IF;
 END $$;
 

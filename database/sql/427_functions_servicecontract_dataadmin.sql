@@ -2,11 +2,6 @@
 -- each applies every parameter its Silo sends and works out the columns the screens read that no save writes.
 -- 210_functions_silos.sql leaves these procedures to this file.
 
--- The who/when text the lists show (Last Updated By, Added By): the user's initials and the time.
-CREATE FUNCTION dbo.SavedByText() RETURNS text LANGUAGE sql STABLE AS $$
-    SELECT concat_ws(' ', dbo.fn_CurrentUserInitials(), to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'))
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- Service steps (Service Contract Details' Service Steps, ServiceItem.Editor, ServiceItem_Copy.Editor)
 -- ----------------------------------------------------------------------------------------------------
