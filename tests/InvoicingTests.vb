@@ -390,7 +390,8 @@ Public Class InvoicingScreensTests
     _form = window.Form
   End Sub
 
-  ''' <summary>Add Manual Statement saves a statement for the client chosen and opens that statement in its Details.</summary>
+  ''' <summary>Add Manual Statement saves a statement for the client chosen and opens that statement in its Details, its status
+  ''' on its traffic light's colour.</summary>
   <Fact>
   Public Sub AddManualStatementOpensTheNewStatementInItsDetails()
     Dim clientId = CInt(Scalar(_db, "INSERT INTO dbo.Client (ClientName, IsActive) VALUES ('Manual statement client', true) RETURNING ClientID"))
@@ -407,6 +408,7 @@ Public Class InvoicingScreensTests
     Dim details = Ui.OpenScreen(Of GALROREN.Main.Screens.ClientInvoice.Details.Fields)(_form)
     Assert.Equal(CInt(Scalar(_db, "SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE ClientID = @p0", clientId)), Ui.OnUI(_form, Function() details.ClientInvoiceID))
     Assert.Equal("Manual statement client", Ui.OnUI(_form, Function() CStr(details.ClientNameTextBox.Value)))
+    Assert.Equal(System.Drawing.ColorTranslator.FromHtml("#FFC000").ToArgb(), Ui.OnUI(_form, Function() details.InvoiceStatusNameTextBox.BackColor.ToArgb())) ' Statement Pending, amber
   End Sub
 
   ''' <summary>Add Invoice Group Invoice(s) with a client but no group, and Statement Approval with a method and notes but

@@ -64,19 +64,21 @@ Public Class ReportScreensTests
   End Sub
 
   ''' <summary>Consignment Summary report (the order's Disposal Service Summary): its lists count the order's checked-in lines
-  ''' of the service asked per asset type (expected, additional, destruction approved; the triage list the triage line only),
+  ''' of the service asked per asset type (expected, additional, destruction approved; the triage list the triage line only;
+  ''' the repatriated list the repatriation lines dispatched),
   ''' the order says more than one asset type came for disposal, and the report's sheet shows the counts.</summary>
   <Fact>
   Public Sub ConsignmentSummaryCountsTheOrdersLinesOfTheServicePerAssetType()
     Dim order = NewOrder(_db, "Summary client " & Guid.NewGuid().ToString("N").Substring(0, 6))
     Dim contract = Function(serviceType As Integer) CInt(Scalar(_db, "INSERT INTO dbo.ServiceContract (ClientID, AssetTypeID, ServiceTypeID, ServiceContractName, IsActive, IsConfirmed) VALUES (@p0, 1, @p1, 'Summary', true, true) RETURNING ServiceContractID", order.ClientID, serviceType))
-    Dim disposal = contract(1), triage = contract(3)
+    Dim disposal = contract(1), repatriation = contract(2), triage = contract(3)
     Dim expected = CInt(Scalar(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, ConsignmentClientID) VALUES (@p0, 'SUM-E', @p1) RETURNING SalesOrderLineID", order.SalesOrderID, order.ClientID))
-    For Each line In {("SUM-E", 1, disposal, expected), ("SUM-A", 1, disposal, 0), ("SUM-R", 2, disposal, 0), ("SUM-T", 1, triage, 0)}
+    For Each line In {("SUM-E", 1, disposal, expected), ("SUM-A", 1, disposal, 0), ("SUM-R", 2, disposal, 0), ("SUM-T", 1, triage, 0), ("SUM-P", 1, repatriation, 0), ("SUM-Q", 1, repatriation, 0)}
       Dim r = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=line.Item1, AssetTypeID:=line.Item2, ServiceContractID:=line.Item3, SalesOrderLineID:=If(line.Item4 = 0, CType(Nothing, Integer?), line.Item4))
       Assert.True(r.Success, r.ErrorMessage)
     Next
     Scalar(_db, "UPDATE dbo.SalesOrderLine SET IsDestructionApproved = true WHERE SalesOrderID = @p0 AND AssetSerialNo = 'SUM-E'", order.SalesOrderID)
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET DispatchedDate = current_date WHERE SalesOrderID = @p0 AND AssetSerialNo IN ('SUM-P', 'SUM-Q')", order.SalesOrderID)
 
     Dim counts = Function(c As Framework.CacheItem) String.Join(", ", c.Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetTypeName") & " " & r.Field(Of Integer)("TotalAssetCount")))
     Assert.Equal("Gas Meter 1", counts(_dal.SalesOrderLine_ExpectedAsset_ReportList.Get(True, False, order.SalesOrderID)))
@@ -84,6 +86,7 @@ Public Class ReportScreensTests
     Assert.Equal("Gas Meter 1, Gas Regulator 1", counts(_dal.SalesOrderLine_AdditionalAsset_ReportList.Get(True, False, order.SalesOrderID)))
     Assert.Equal("Gas Meter 1", counts(_dal.SalesOrderLine_DestructionApproved_ReportList.Get(True, False, order.SalesOrderID)))
     Assert.Equal("Gas Meter 1", counts(_dal.SalesOrderLine_TriageAsset_ReportList.Get(order.SalesOrderID)))
+    Assert.Equal("Gas Meter 2", counts(_dal.SalesOrderLine_Repatriated_ReportList.Get(order.SalesOrderID)))
     Dim header = _dal.SalesOrder_Report.Get(order.SalesOrderID)
     Assert.Equal({True, False}, {header.GetSingleValue(Of Boolean)(Silos.SalesOrder_Report.Fields.HASMULTIPLEDISPOSALASSETTYPE), header.GetSingleValue(Of Boolean)(Silos.SalesOrder_Report.Fields.HASMULTIPLETRIAGEREFURBISHMENTASSETTYPE)})
     Assert.Equal(Date.Today, header.GetSingleValue(Of Date)(Silos.SalesOrder_Report.Fields.REPORTDATE))

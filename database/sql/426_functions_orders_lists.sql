@@ -351,11 +351,18 @@ RETURNS SETOF dbo."usp_getsalesorderline_stored_reportlist_row" LANGUAGE sql STA
     SELECT c.assettypename, $1, c.totalassetcount FROM dbo.SalesOrderSummary_Count($1, 'Stored', 3) c
 $$;
 
--- the Repatriation section's lists: every line received (and those of the repatriation service), the destroyed
+-- the Repatriation section's lists: every line received (and those of the repatriation service), the repatriation
+-- service's dispatched (Assets Repatriated), the destroyed
 CREATE TYPE dbo."usp_getsalesorderline_receivedasset_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer, "totalrepatriationassetcount" integer);
 CREATE FUNCTION dbo."usp_getsalesorderline_receivedasset_reportlist"("salesorderid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_receivedasset_reportlist_row" LANGUAGE sql STABLE AS $$
     SELECT c.assettypename, $1, c.totalassetcount, c.totalrepatriationassetcount FROM dbo.SalesOrderSummary_Count($1, 'Received') c
+$$;
+
+CREATE TYPE dbo."usp_getsalesorderline_repatriated_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatriated_reportlist"("salesorderid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatriated_reportlist_row" LANGUAGE sql STABLE AS $$
+    SELECT c.assettypename, $1, c.totalassetcount FROM dbo.SalesOrderSummary_Count($1, 'Dispatched', 2) c
 $$;
 
 CREATE TYPE dbo."usp_getsalesorderline_destroyed_reportlist_row" AS ("assettypename" text, "salesorderid" integer, "totalassetcount" integer);

@@ -44,6 +44,8 @@ Namespace ClientInvoice.Details
             InvoiceRefTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "InvoiceRefTextBox"}
             InvoiceStatusNameTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "InvoiceStatusNameTextBox_Label", .Caption = "Invoice Status:"}
             InvoiceStatusNameTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "InvoiceStatusNameTextBox"}
+            ' Read only, so its background takes the status's traffic light colour (ApplyTrafficLight) under the light's text colour.
+            InvoiceStatusNameTextBox.ControlPermissions.DesignPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly
             InvoiceTypeNameTextBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "InvoiceTypeNameTextBox_Label", .Caption = "Invoice Type:"}
             InvoiceTypeNameTextBox = New RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox With {.Name = "InvoiceTypeNameTextBox"}
             IsAccrueToActivityDatesCheckBox_Label = New RalnoRo.WinForms.Controls.Labels.Label With {.Name = "IsAccrueToActivityDatesCheckBox_Label", .Caption = "Is Accrue To Activity Dates:"}
