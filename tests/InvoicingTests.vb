@@ -238,6 +238,8 @@ Public Class InvoicingTests
   ''' <summary>A checked-in order of a client with a price, invoiced as Add Consignment Order Statement does; gives the invoice.</summary>
   Private Function PricedInvoice(dal As AppDBService, clientName As String, ParamArray serials() As String) As Integer
     Dim order = NewOrder(_db, clientName)
+    Dim addressId = CInt(dal.Address.Save("1 Dock Road", Nothing, Nothing, Nothing, Nothing, "HU1 1AA", "Hull").ReturnValue)
+    OrdersData.Scalar(_db, "UPDATE dbo.Client SET MainAddressID = @p0 WHERE ClientID = @p1", addressId, order.ClientID)
     CheckIn(dal, order.SalesOrderID, NewCage(_db), serials)
     Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
     Assert.True(dal.ClientPriceItem.Save(5D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, 38, Nothing).Success)
@@ -265,6 +267,7 @@ Public Class InvoicingTests
     Assert.Equal({"Asset Check In", "Haulage", "Goodwill"}, lines.Select(Function(r) r.Field(Of String)("DESCRIPTION")))
     Assert.Equal({10D, 70D, -20D}, lines.Select(Function(r) r.Field(Of Decimal)("TOTALPRICEEXCVAT")))
     Assert.Equal(Invoice(dal, invoiceId).Field(Of Decimal)("TotalPriceExcVAT"), lines.Sum(Function(r) r.Field(Of Decimal)("TOTALPRICEEXCVAT")))
+    Assert.Equal("1 Dock Road, Hull, HU1 1AA", Invoice(dal, invoiceId).Field(Of String)("FullAddress")) ' its Address: the client's main address
     Assert.Equal("2", dal.ClientInvoiceDebitLine_List.Get(invoiceId).Data.Rows(0).Field(Of String)("INVOICELINENO"))
     Assert.Equal("3", dal.ClientInvoiceCreditLine_List.Get(invoiceId).Data.Rows(0).Field(Of String)("INVOICELINENO"))
     Assert.Equal("1 - Asset Check In", dal.ClientInvoiceSummaryLine_SimpleList.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single().Field(Of String)("CLIENTINVOICESUMMARYLINETEXT"))

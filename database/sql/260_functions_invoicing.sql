@@ -174,7 +174,7 @@ BEGIN
             isseparate, isinvoicegroup, clientporef, invoicedate, statementdate, fulladdress, lastupdatedtext)
     SELECT $1, $2, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = $2), $3, $4, NOT $4,
            $2 IS NOT NULL, $3 IS NOT NULL, $5, current_date, current_date,
-           (SELECT concat_ws(', ', x.address1, x.address2, x.address3) FROM dbo.client x WHERE x.clientid = $1),
+           dbo.Client_FullAddress($1), -- the client's main address (251)
            to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
     RETURNING c.clientinvoiceid INTO v_id;
     RETURN v_id;
