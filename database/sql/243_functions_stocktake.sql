@@ -5,6 +5,14 @@
 -- 2 Complete, 3 Cancelled; item status 1 Expected, 2 Unexpected, 3 Missing, 6 Pending. Messages starting
 -- with '*' are shown to the user. 210_functions_silos.sql leaves these procedures to this file.
 
+-- "n of m" and its percentage of a stocktake's counts (its texts and percentages).
+CREATE FUNCTION dbo.stocktake_oftext(n bigint, m bigint) RETURNS text LANGUAGE sql IMMUTABLE AS $$
+    SELECT coalesce($1, 0) || ' of ' || coalesce($2, 0)
+$$;
+CREATE FUNCTION dbo.stocktake_percent(n bigint, m bigint) RETURNS numeric LANGUAGE sql IMMUTABLE AS $$
+    SELECT round(100.0 * coalesce($1, 0) / nullif($2, 0), 1)
+$$;
+
 -- What each stocktake type is (the details screen shows its tabs by these).
 UPDATE dbo.stocktaketype t SET isstocklocation = t.stocktaketypeid = 1, isassetaudit = t.stocktaketypeid = 4,
     isnotassetaudit = t.stocktaketypeid <> 4;
@@ -226,12 +234,12 @@ BEGIN
         totalstocktakeassetcount = (SELECT count(*)::int FROM dbo.stocktakeasset a WHERE a.stocktakeid = t.stocktakeid),
         totalstocktakeitemcount = (SELECT count(*)::int FROM dbo.stocktakeitem i WHERE i.stocktakeid = t.stocktakeid),
         allunexpectedcount = (SELECT coalesce(sum(l.unexpectedcount), 0)::int FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
-        missingtext = (SELECT coalesce(sum(l.missingcount), 0) || ' of ' || coalesce(sum(l.originalcount), 0) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
-        pendingtext = (SELECT coalesce(sum(l.pendingcount), 0) || ' of ' || coalesce(sum(l.originalcount), 0) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
-        allexpectedtext = (SELECT coalesce(sum(l.expectedcount), 0) || ' of ' || coalesce(sum(l.originalcount), 0) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
-        missingpercent = (SELECT round(100.0 * sum(l.missingcount) / nullif(sum(l.originalcount), 0), 1) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
-        pendingpercent = (SELECT round(100.0 * sum(l.pendingcount) / nullif(sum(l.originalcount), 0), 1) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
-        allexpectedpercent = (SELECT round(100.0 * sum(l.expectedcount) / nullif(sum(l.originalcount), 0), 1) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid)
+        missingtext = (SELECT dbo.stocktake_oftext(sum(l.missingcount), sum(l.originalcount)) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        pendingtext = (SELECT dbo.stocktake_oftext(sum(l.pendingcount), sum(l.originalcount)) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        allexpectedtext = (SELECT dbo.stocktake_oftext(sum(l.expectedcount), sum(l.originalcount)) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        missingpercent = (SELECT dbo.stocktake_percent(sum(l.missingcount), sum(l.originalcount)) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        pendingpercent = (SELECT dbo.stocktake_percent(sum(l.pendingcount), sum(l.originalcount)) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid),
+        allexpectedpercent = (SELECT dbo.stocktake_percent(sum(l.expectedcount), sum(l.originalcount)) FROM dbo.stocktakestocklocation l WHERE l.stocktakeid = t.stocktakeid)
     WHERE t.stocktakeid = $1;
 END $$;
 

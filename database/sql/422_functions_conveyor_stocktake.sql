@@ -9,14 +9,6 @@ UPDATE dbo.stocktakeitemstatus s SET isuseroption = s.stocktakeitemstatusid NOT 
     isallasset = s.stocktakeitemstatusid IN (1, 2, 3, 6) OR s.stocktakeitemstatusid BETWEEN 13 AND 19,
     isallitem = s.stocktakeitemstatusid IN (1, 2, 3, 6) OR s.stocktakeitemstatusid BETWEEN 7 AND 12;
 
--- "n of m" and its percentage, as the stocktake's other texts (243's CalcTotals).
-CREATE FUNCTION dbo.stocktake_oftext(n bigint, m bigint) RETURNS text LANGUAGE sql IMMUTABLE AS $$
-    SELECT coalesce($1, 0) || ' of ' || coalesce($2, 0)
-$$;
-CREATE FUNCTION dbo.stocktake_percent(n bigint, m bigint) RETURNS numeric LANGUAGE sql IMMUTABLE AS $$
-    SELECT round(100.0 * coalesce($1, 0) / nullif($2, 0), 1)
-$$;
-
 -- Conveyor Asset (a Re-Sort call's row).
 CREATE TYPE dbo."usp_getconveyorasset_row" AS ("conveyorassetid" integer, "errormessage" text, "warningmessage" text, "laneno" text);
 CREATE FUNCTION dbo."usp_getconveyorasset"("conveyorassetid" integer DEFAULT NULL)
