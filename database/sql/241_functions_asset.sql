@@ -227,8 +227,20 @@ BEGIN
     -- a destroyed, dispatched, transferred or approved asset keeps its status
     UPDATE dbo.asset a SET assetstatusid = CASE WHEN x.hasprocessingcomplete AND a.assetstatusid NOT IN (6, 7, 8, 17, 18) THEN 15 ELSE a.assetstatusid END,
         lastprocesseddatetime = x.processeddatetime, lastprocesseddate = x.processeddatetime::date,
-        criticalfailurecategoryid = x.criticalfailurecategoryid
-    FROM dbo.salesorderline x WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL AND a.assetid = x.assetid;
+        criticalfailurecategoryid = x.criticalfailurecategoryid,
+        lastprocessedbyuid = p.processedbyuid, lastprocesseduserinitials = p.userinitials, -- who processed its last step, and when
+        lastprocessedtext = concat_ws(' ', p.userinitials, to_char(p.processeddatetime, 'DD/MM/YYYY HH24:MI')),
+        criticalfailserviceitemnotes = c.serviceitemnotes, criticalfailserviceitemshortnotes = c.serviceitemshortnotes -- its critical step's
+    FROM dbo.salesorderline x LEFT JOIN LATERAL (SELECT s.processedbyuid, s.processeddatetime, u.userinitials FROM dbo.assetserviceitem s
+        LEFT JOIN dbo.dbuser u ON u.dbuserid = s.processedbyuid WHERE s.salesorderlineid = x.salesorderlineid AND s.processeddatetime IS NOT NULL
+        ORDER BY s.processeddatetime DESC LIMIT 1) p ON true
+    LEFT JOIN LATERAL (SELECT s.serviceitemnotes, s.serviceitemshortnotes FROM dbo.assetserviceitem s JOIN dbo.failurecategory f
+        ON f.failurecategoryid = s.failurecategoryid WHERE s.salesorderlineid = x.salesorderlineid AND f.iscritical
+        ORDER BY s.processeddatetime DESC LIMIT 1) c ON true
+    WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL AND a.assetid = x.assetid;
+    UPDATE dbo.salesorderline x SET assetstatusid = a.assetstatusid -- the asset's line follows its status
+    FROM dbo.asset a WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND a.salesorderlineid = x.salesorderlineid
+      AND x.assetstatusid IS DISTINCT FROM a.assetstatusid;
 END $$;
 
 CREATE FUNCTION dbo.usp_SaveAssetServiceItem(INOUT assetserviceitemid integer DEFAULT NULL, notes text DEFAULT NULL,

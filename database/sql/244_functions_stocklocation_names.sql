@@ -31,7 +31,7 @@ RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
            t."labelclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
-           t."weighbridgeticketname",
+           (SELECT o.weighbridgeticketname FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid), -- its order's receipt ref
            t."criticalfailserviceitemshortnotes",
            t."isinstorage",
            t."isnotinstorage",
@@ -40,7 +40,7 @@ RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
            t."servicecontractid",
            t."lastprocessedtext",
            t."filterservicetypeid",
-           t."hasnomanufactureyear",
+           t.manufactureyear IS NULL,
            t."criticalfailurecategoryid",
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
            coalesce(t."instockhandlingunitstocklocationname", CASE WHEN p.stocklocationtypeid = 7 THEN p.stocklocationname END),
@@ -51,10 +51,10 @@ RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
            t."filterassetmatchtypeid",
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            t."instockdispatchpalletstocklocationid",
-           t."isdispatchlayer",
-           t."isinstockanddispatchlayerorstocklayer",
+           d.isdispatchlayer, -- picked onto a dispatch pallet's layer, not yet dispatched
+           coalesce(t.isinstock, false) AND (d.isdispatchlayer OR coalesce(t.isstocklayer, false)),
            t."isstocklayer",
-           t."instockstocklocationname",
+           c.stocklocationname, -- the Stock Item Ref: its cage ("C4"), the layer in its own column
            t."instockstocklocationno",
            t."compositeownerclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
@@ -66,6 +66,8 @@ RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
     FROM dbo."asset" t -- where its cage stands: a handling unit, or a place
     LEFT JOIN dbo.stocklocation c ON c.stocklocationid = t.stockcagestocklocationid AND t.isinstock
     LEFT JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
+    CROSS JOIN LATERAL (SELECT EXISTS (SELECT 1 FROM dbo.salesorderline l WHERE l.salesorderlineid = t.salesorderlineid
+        AND l.dispatchlayerstocklocationname IS NOT NULL AND l.dispatcheddate IS NULL) AS isdispatchlayer) d
     WHERE ($1 IS NULL OR t."assetmodelid" = $1)
       AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
       AND ($3 IS NULL OR t."assettypeid" = $3)
@@ -74,6 +76,7 @@ RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
       AND ($10 IS NULL OR t."badgeclientid" = $10)
       AND ($11 IS NULL OR t."labelclientid" = $11)
       AND ($15 IS NULL OR t."consignmentclientid" = $15)
+      AND ($6 IS NULL OR t.compositedeliverydate >= $6) AND ($7 IS NULL OR t.compositedeliverydate <= $7) -- its arrival date
     ORDER BY t."assetid"
 $$;
 
@@ -262,7 +265,8 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetserviceitem_row" LANGUAGE sql STAB
     ORDER BY t."salesorderlineid"
 $$;
 
--- (was generated) Silos/SalesOrderLine_CheckedInList
+-- (was generated) Silos/SalesOrderLine_CheckedInList: Asset Check In's list, the lines checked in on its delivery pallet,
+-- only mine (IsCurrentUser), only the last 10 (IsRecent)
 CREATE TYPE dbo."usp_getsalesorderline_checkedinlist_row" AS ("assetmatchtypename" text, "assetserialno" text, "assettypename" text, "salesorderid" integer, "salesorderlineid" integer, "servicecontractname" text, "trafficlightid" integer, "assetmodelname" text, "assetstatusname" text, "servicetypename" text, "stocklocationfullname" text, "iscurrentuser" boolean, "isrecent" boolean, "deliverypalletstocklocationname" text, "canbeprocessed" boolean, "isallinstock" boolean, "modelgroupname" text, "compositeownerclientname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_checkedinlist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL, "deliverypalletstocklocationname" text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_checkedinlist_row" LANGUAGE sql STABLE AS $$
@@ -277,14 +281,21 @@ RETURNS SETOF dbo."usp_getsalesorderline_checkedinlist_row" LANGUAGE sql STABLE 
            (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
            (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
            t."stocklocationfullname",
-           t."iscurrentuser",
-           t."isrecent",
+           t.checkedinbyme,
+           t.lastten,
            dbo.stocklocation_fullname(t."deliverypalletstocklocationid"),
            t."canbeprocessed",
            t."isallinstock",
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")
-    FROM dbo."salesorderline" t
+    FROM (SELECT x.*, x.processedbyuid = dbo.fn_CurrentDBUserID() AS checkedinbyme, -- who checked it in (220)
+                 row_number() OVER (ORDER BY x.checkedindatetime DESC, x.salesorderlineid DESC) <= 10 AS lastten
+          FROM dbo."salesorderline" x
+          WHERE x.checkedindatetime IS NOT NULL -- the lines checked in on that delivery pallet (by me)
+            AND ($3 IS NULL OR x.deliverypalletstocklocationid = (SELECT s.stocklocationid FROM dbo.stocklocation s
+                WHERE s.stocklocationtypeid = 2 AND upper(s.stocklocationname) = upper(btrim($3))))
+            AND ($1 IS NOT TRUE OR x.processedbyuid = dbo.fn_CurrentDBUserID())) t
+    WHERE ($2 IS NOT TRUE OR t.lastten) -- the last 10 checked in
     ORDER BY t."salesorderlineid"
 $$;
 

@@ -36,10 +36,10 @@ RETURNS SETOF dbo."usp_getasset_export_row" LANGUAGE sql STABLE AS $$
            t."servicecontractid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
            (SELECT y."servicetypename" FROM dbo."servicecontract" x JOIN dbo."servicetype" y ON y."servicetypeid" = x."servicetypeid" WHERE x."servicecontractid" = t."servicecontractid"),
-           t."weighbridgeticketname",
+           (SELECT o.weighbridgeticketname FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid), -- its order's receipt ref
            t."lastprocesseduserinitials",
            t."lastprocesseddate",
-           t."hasnomanufactureyear",
+           t.manufactureyear IS NULL,
            t."criticalfailurecategoryid",
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
            coalesce(t."instockhandlingunitstocklocationname", CASE WHEN p.stocklocationtypeid = 7 THEN p.stocklocationname END),
@@ -48,7 +48,7 @@ RETURNS SETOF dbo."usp_getasset_export_row" LANGUAGE sql STABLE AS $$
            t."locationid",
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
            t."filterassetmatchtypeid",
-           t."instockstocklocationname",
+           c.stocklocationname, -- the Stock Item Ref: its cage ("C4"), the layer in its own column
            t."instockstocklocationno",
            t."compositeownerclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
@@ -69,6 +69,7 @@ RETURNS SETOF dbo."usp_getasset_export_row" LANGUAGE sql STABLE AS $$
       AND ($12 IS NULL OR t."labelclientid" = $12)
       AND ($13 IS NULL OR t."manufacturerid" = $13)
       AND ($14 IS NULL OR t."manufactureyear" = $14)
+      AND ($1 IS NULL OR t.compositedeliverydate >= $1) AND ($2 IS NULL OR t.compositedeliverydate <= $2) -- its arrival date
     ORDER BY t."assetid"
 $$;
 
