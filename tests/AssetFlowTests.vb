@@ -211,6 +211,75 @@ Public Class AssetFlowTests
     Assert.Equal("AF details", details.Field(Of String)(Silos.Asset_Editor.Fields.OWNERCLIENTNAME))
     Assert.StartsWith("Checked In", _dal.SalesOrderLine_AuditTrail.Get(Nothing, assetID).Data.Rows(0).Field(Of String)(Silos.SalesOrderLine_AuditTrail.Fields.AUDITNAME))
     Assert.True(_dal.Asset_Query.Get(assetID).Data.Rows(0).Field(Of Boolean)(Silos.Asset_Query.Fields.ISNOTCONVEYOR))
+    ' its title (full name), and Asset Query's >> search finds it by its serial alone
+    Assert.Equal("AF-DETAILS", details.Field(Of String)(Silos.Asset_Editor.Fields.ASSETFULLNAME))
+    Dim found = _dal.Asset_Search.Get("F-DETAIL").Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(assetID, found.Field(Of Integer)(Silos.Asset_Search.Fields.ASSETID))
+  End Sub
+
+  ''' <summary>Asset Check In's list: the lines checked in on its delivery pallet, only the last 10, only mine.</summary>
+  <Fact>
+  Public Sub CheckInListShowsItsPalletsLinesTheLastTenAndMine()
+    Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(_dal.SalesOrder_Delivery.Execute(order.ReturnValue, 100, 7, 2).Success)
+    Dim pallets = _dal.StockLocation_DeliveryPalletList.Get(order.ReturnValue, Nothing, Nothing, Nothing).Data.Rows.Cast(Of DataRow)().ToList()
+    Dim cage = _dal.StockLocation_AddStockCage.Execute(Nothing, 1, 1)
+    Dim serial = Function(i As Integer) $"AF-CIL-{order.ReturnValue}-{i}"
+    For i = 1 To 11
+      Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.ReturnValue, AssetSerialNo:=serial(i), StockCageStockLocationName:="C" & cage.ReturnValue,
+                                                     DeliveryPalletStockLocationID:=pallets(0).Field(Of Integer)(Silos.StockLocation_DeliveryPalletList.Fields.STOCKLOCATIONID),
+                                                     StockLayerStockLocationName:="1")
+      Assert.True(line.Success, line.ExtendedErrorMessage)
+    Next
+    Dim listed = Function(mine As Boolean, recent As Boolean, pallet As DataRow) _dal.SalesOrderLine_CheckedInList _
+        .Get(mine, recent, pallet.Field(Of String)(Silos.StockLocation_DeliveryPalletList.Fields.STOCKLOCATIONNAME)).Data.Rows.Cast(Of DataRow)() _
+        .Select(Function(r) r.Field(Of String)(Silos.SalesOrderLine_CheckedInList.Fields.ASSETSERIALNO)).ToList()
+    Assert.Equal(11, listed(False, False, pallets(0)).Count)
+    Assert.Empty(listed(False, False, pallets(1)))
+    Dim lastTen = listed(False, True, pallets(0))
+    Assert.Equal(10, lastTen.Count)
+    Assert.DoesNotContain(serial(1), lastTen)
+
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET ProcessedByUID = NULL WHERE AssetSerialNo = @p0", serial(11)) ' checked in by another user
+    _dal.ExpireAllCache()
+    Dim mineOnly = listed(True, False, pallets(0))
+    Assert.Equal(10, mineOnly.Count)
+    Assert.DoesNotContain(serial(11), mineOnly)
+  End Sub
+
+  ''' <summary>Assets list: Stock Item Ref is the cage ("C12"), narrowed by its Layer; the delivery dates narrow by the order's arrival.</summary>
+  <Fact>
+  Public Sub AssetsListFindsTheCageRefAndLayerAndTheDeliveryDates()
+    Dim order = NewOrder(_db, "AF asset list")
+    Scalar(_db, "UPDATE dbo.SalesOrder SET ActualDeliveryDateTime = localtimestamp WHERE SalesOrderID = @p0", order.SalesOrderID)
+    Dim placed = CheckIn("AF-LIST-" & order.SalesOrderID, salesOrderID:=order.SalesOrderID)
+    Dim serials = Function(cage As String, layer As Integer?, fromDate As Date?) _dal.Asset_List _
+        .Get(ConsignmentClientID:=order.ClientID, InStockStockLocationName:=cage, InStockStockLocationNo:=layer, DeliveryFromDate:=fromDate).Data.Rows _
+        .Cast(Of DataRow)().Select(Function(r) r.Field(Of String)(Silos.Asset_List.Fields.ASSETSERIALNO)).ToList()
+    Assert.Equal({"AF-LIST-" & order.SalesOrderID}, serials("C" & placed.CageID, Nothing, Nothing))
+    Assert.Single(serials("C" & placed.CageID, 1, Date.Today))
+    Assert.Empty(serials("C" & placed.CageID, 2, Nothing))
+    Assert.Empty(serials(Nothing, Nothing, Date.Today.AddDays(1)))
+  End Sub
+
+  ''' <summary>Undo Destruction of a processed asset: the asset and its line are both Processing Complete again.</summary>
+  <Fact>
+  Public Sub UndoneDestructionApprovalOfAProcessedAssetLeavesLineAndAssetProcessingComplete()
+    Dim contract = _dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "AF undo " & Guid.NewGuid().ToString("N").Substring(0, 6), Nothing, False, Nothing, True)
+    Assert.True(_dal.ServiceItem.Save(contract.ReturnValue, Nothing, "Visual", 1, False, False, False, Nothing, Nothing, True, Nothing).Success)
+    Dim placed = CheckIn("AF-UNDO-" & contract.ReturnValue, contract.ReturnValue)
+    Dim stepID = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID).Data.Rows(0).Field(Of Integer)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMID)
+    Assert.True(_dal.AssetServiceItem.Save(stepID, "fine", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).Success)
+    Assert.True(_dal.SalesOrderLine_CalcTotals.Execute(placed.LineID, False, Nothing, Nothing, False, Nothing).Success)
+    Assert.True(_dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderLineID:=placed.LineID).Success)
+
+    ' as Asset Details' Undo Destruction: the undo, then the line's totals
+    Dim undone = _dal.SalesOrderLine_UndoDestructionApproval.Execute(placed.LineID)
+    Assert.True(undone.Success, undone.ExtendedErrorMessage)
+    Assert.True(_dal.SalesOrderLine_CalcTotals.Execute(placed.LineID, False, Nothing, Nothing, False, Nothing).Success)
+    _dal.ExpireAllCache()
+    Assert.Equal("Processing Complete", _dal.SalesOrderLine.Get(placed.LineID).GetSingleValue(Of String)(Silos.SalesOrderLine.Fields.ASSETSTATUSNAME, True))
+    Assert.Equal(15, Scalar(_db, "SELECT a.AssetStatusID FROM dbo.Asset a JOIN dbo.SalesOrderLine l ON l.AssetID = a.AssetID WHERE l.SalesOrderLineID = @p0", placed.LineID))
   End Sub
 
   <Fact>
@@ -238,6 +307,13 @@ Public Class AssetFlowTests
     Dim assetID = _dal.Asset_SimpleSearch.Get("AF-CRIT-" & tag).Data.Rows(0).Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)
     Assert.Equal("Dead " & tag, _dal.Asset_Editor.Get(assetID).Data.Rows(0).Field(Of String)(Silos.Asset_Editor.Fields.CRITICALFAILURECATEGORYNAME))
     Assert.True(_dal.SalesOrderLine_AuditTrail.Get(Nothing, assetID).Data.Rows(1).Field(Of Boolean)(Silos.SalesOrderLine_AuditTrail.Fields.HASNOTES))
+    ' the Assets list and CSV: the critical step's notes, and who processed the last step when
+    Dim listed = _dal.Asset_List.Get(AssetSerialNo:="AF-CRIT-" & tag).Data.Rows(0)
+    Assert.Equal("dead", listed.Field(Of String)(Silos.Asset_List.Fields.CRITICALFAILSERVICEITEMSHORTNOTES))
+    Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), listed.Field(Of String)(Silos.Asset_List.Fields.LASTPROCESSEDTEXT))
+    Dim exported = _dal.Asset_Export.Get(AssetSerialNo:="AF-CRIT-" & tag).Data.Rows(0)
+    Assert.Equal("dead", exported.Field(Of String)(Silos.Asset_Export.Fields.CRITICALFAILSERVICEITEMNOTES))
+    Assert.False(String.IsNullOrEmpty(exported.Field(Of String)(Silos.Asset_Export.Fields.LASTPROCESSEDUSERINITIALS)))
   End Sub
 
   <Fact>

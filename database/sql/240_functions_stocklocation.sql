@@ -402,7 +402,8 @@ RETURNS SETOF dbo."usp_getasset_stockcagelist_row" LANGUAGE sql STABLE AS $$
            t."stockcagestocklocationid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."trafficlightid",
-           t."dispatchorderno",
+           (SELECT coalesce(x.dispatchorderno, x.dispatchorderid) FROM dbo.salesorderline l JOIN dbo.dispatchorder x ON x.dispatchorderid = l.dispatchorderid
+            WHERE l.salesorderlineid = t.salesorderlineid), -- the dispatch order its line is on
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid")

@@ -360,7 +360,8 @@ CREATE TYPE dbo.usp_getsalesorderline_lastcheckedin_row AS (hascompleteassetserv
 CREATE FUNCTION dbo.usp_GetSalesOrderLine_LastCheckedIn()
 RETURNS SETOF dbo.usp_getsalesorderline_lastcheckedin_row LANGUAGE sql STABLE AS $$
     SELECT EXISTS (SELECT 1 FROM dbo.assetserviceitem s WHERE s.salesorderlineid = t.salesorderlineid AND s.processeddatetime IS NOT NULL),
-           t.istriagecheckinandprocess, t.salesorderlineid
+           coalesce((SELECT d.istriagecheckinandprocess FROM dbo.stocklocation d WHERE d.stocklocationid = t.deliverypalletstocklocationid), false), -- its pallet's mode
+           t.salesorderlineid
     FROM dbo.salesorderline t WHERE t.checkedindate IS NOT NULL
     ORDER BY t.salesorderlineid DESC LIMIT 1
 $$;

@@ -118,7 +118,7 @@ RETURNS SETOF dbo."usp_getasset_query_row" LANGUAGE sql STABLE AS $$
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            coalesce(t."salesorderno", (SELECT coalesce(o.salesorderno, o.salesorderid) FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid)),
            t."salesorderlineid",
-           t."dispatchorderno",
+           (SELECT coalesce(x.dispatchorderno, x.dispatchorderid) FROM dbo.dispatchorder x WHERE x.dispatchorderid = l.dispatchorderid), -- its line's
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
            t."servicecontractfullname",
            t."isinstock",
@@ -145,8 +145,8 @@ CREATE TYPE dbo."usp_getasset_search_row" AS ("assetid" integer, "assettypename"
 CREATE FUNCTION dbo."usp_getasset_search"("dbsearchtext" text DEFAULT NULL, "assetid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getasset_search_row" LANGUAGE sql STABLE AS $$
     SELECT t."assetid",
-           (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."assetfullname",
+           y.assettypename,
+           t.assetserialno || coalesce(' - ' || y.assettypename, ''), -- serial - type, as Asset Details' title
            t."assetserialno",
            t."trafficlightid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
@@ -160,9 +160,11 @@ RETURNS SETOF dbo."usp_getasset_search_row" LANGUAGE sql STABLE AS $$
            t."simimeino",
            t."simrecoveredynanswerid",
            dbo.stocklocation_fullname(t."stockcagestocklocationid"),
-           t."issimrecoveryatdestruction"
-    FROM dbo."asset" t
-    WHERE ($2 IS NULL OR t."assetid" = $2)
+           coalesce((SELECT x.issimrecoveryatdestruction FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid), false) -- its contract's
+    FROM dbo."asset" t LEFT JOIN dbo.assettype y ON y.assettypeid = t.assettypeid
+    WHERE ($2 IS NULL OR t."assetid" = $2) -- the serial searched for, or the full name a row gave
+      AND (nullif(btrim($1), '') IS NULL OR t.assetserialno ILIKE '%' || btrim($1) || '%'
+           OR upper(t.assetserialno || coalesce(' - ' || y.assettypename, '')) = upper(btrim($1)))
     ORDER BY t."assetid"
 $$;
 
@@ -251,8 +253,8 @@ CREATE FUNCTION dbo."usp_getsalesorderline_assetserviceitem"("salesorderlineid" 
 RETURNS SETOF dbo."usp_getsalesorderline_assetserviceitem_row" LANGUAGE sql STABLE AS $$
     SELECT t."deliverypalletstocklocationid",
            t."isdispatchapproved",
-           t."isprocessinglocked",
-           t."isstocklocationrequiredafterprocessing",
+           coalesce(t.isdispatchapproved, false) OR coalesce(t.isdestructionapproved, false), -- as its steps (241)
+           coalesce((SELECT d.istriagecheckinandprocess FROM dbo.stocklocation d WHERE d.stocklocationid = t.deliverypalletstocklocationid), false), -- checked in to be processed at once, without a cage
            t."istransferredordispatchordestructionapproved",
            t."nextassetserviceitemid",
            t."salesorderid",
@@ -518,13 +520,13 @@ RETURNS SETOF dbo."usp_getasset_stocktakesearch_row" LANGUAGE sql STABLE AS $$
            t."badgeclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."hascheckinphoto",
-           t."hasmoduleserialno",
-           t."isassetmodelreq",
-           t."isbadgeclientreq",
-           t."iscompositemoduleserialnoreq",
-           t."islabelclientreq",
-           t."ismanufacturerserialnoreq",
-           t."ismoduleserialnoreq",
+           coalesce(m.hasmoduleserialno, y.hasmoduleserialno, false), -- its model's (else type's) rule
+           coalesce(c.isassetmodelreq, false), -- what its service contract requires
+           coalesce(c.isbadgeclientreq, false),
+           coalesce(c.ismoduleserialnoreq AND coalesce(m.hasmoduleserialno, y.hasmoduleserialno), false),
+           coalesce(c.islabelclientreq, false),
+           coalesce(c.ismanufacturerserialnoreq, false),
+           coalesce(c.ismoduleserialnoreq, false),
            t."labelclientid",
            t."manufacturerid",
            t."manufacturerserialno",
@@ -544,19 +546,21 @@ RETURNS SETOF dbo."usp_getasset_stocktakesearch_row" LANGUAGE sql STABLE AS $$
            t."isallfoundinassetaudit",
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            t."consignmentclientid",
-           t."isforeignasset",
+           coalesce(l.isforeignasset, false),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."compositeownerclientid"),
            t."locationid",
            (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
            t."workflowtypetrafficlightid",
            t."dispatchorderavailabletoprocessbyuid",
            t."dispatchorderid",
-           t."dispatchorderno",
+           (SELECT coalesce(x.dispatchorderno, x.dispatchorderid) FROM dbo.dispatchorder x WHERE x.dispatchorderid = coalesce(t.dispatchorderid, l.dispatchorderid)),
            t."isallinvalidasset",
-           t."isdispatchlayer",
+           coalesce(l.dispatchlayerstocklocationname IS NOT NULL AND l.dispatcheddate IS NULL, false), -- picked onto a dispatch layer
            t."isinternalstockcagereq",
-           t."isgasregulator"
-    FROM dbo."asset" t
+           coalesce(y.isgasregulator, false)
+    FROM dbo."asset" t LEFT JOIN dbo.salesorderline l ON l.salesorderlineid = t.salesorderlineid
+    LEFT JOIN dbo.assettype y ON y.assettypeid = t.assettypeid LEFT JOIN dbo.assetmodel m ON m.assetmodelid = t.assetmodelid
+    LEFT JOIN dbo.servicecontract c ON c.servicecontractid = t.servicecontractid
     WHERE ($2 IS NULL OR upper(t."assetserialno") = upper(btrim($2)))
     ORDER BY t."assetid"
 $$;

@@ -132,7 +132,8 @@ DECLARE n integer;
 BEGIN
     DELETE FROM dbo.AssetEvent;
     INSERT INTO dbo.AssetEvent (AssetEventTypeName, ProcessedDateTime, AssetSerialNo, AssetModelName, AssetTypeName, ConsignmentClientName,
-                                CompositeOwnerClientName, LocationName, ReturnReasonName, TrackingCode, DispatchOrderFullName, DispatchLoadNoText)
+                                CompositeOwnerClientName, LocationName, ReturnReasonName, TrackingCode, DispatchOrderFullName, DispatchLoadNoText,
+                                THNReportModelGroupName)
     SELECT e.typename, e.at, l.AssetSerialNo,
            (SELECT m.AssetModelName FROM dbo.AssetModel m WHERE m.AssetModelID = l.AssetModelID),
            (SELECT t.AssetTypeName FROM dbo.AssetType t WHERE t.AssetTypeID = l.AssetTypeID),
@@ -141,7 +142,9 @@ BEGIN
            (SELECT x.LocationName FROM dbo.Location x WHERE x.LocationID = l.LocationID),
            (SELECT r.ReturnReasonName FROM dbo.ReturnReason r WHERE r.ReturnReasonID = l.ReturnReasonID),
            l.TrackingCode, CASE WHEN e.typename = 'Dispatched' THEN l.DispatchOrderNoText END,
-           CASE WHEN e.typename = 'Dispatched' THEN l.DispatchLoadID::text END
+           CASE WHEN e.typename = 'Dispatched' THEN l.DispatchLoadID::text END,
+           (SELECT g.ModelGroupName FROM dbo.ModelGroup g WHERE g.ModelGroupID = coalesce(l.ModelGroupID,
+                (SELECT a.ModelGroupID FROM dbo.Asset a WHERE a.AssetID = l.AssetID))) -- its model group, as the In Stock Asset rows
     FROM dbo.SalesOrderLine l
     CROSS JOIN LATERAL (VALUES ('Checked In', coalesce(l.CheckedInDateTime, l.CheckedInDate::timestamp)),
                                ('Dispatched', l.DispatchedDate::timestamp), ('Destroyed', l.DestroyedDate::timestamp)) AS e(typename, at)

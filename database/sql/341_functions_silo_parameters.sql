@@ -156,21 +156,21 @@ RETURNS SETOF dbo."usp_getsalesorderline_byassetid_row" LANGUAGE sql STABLE AS $
            t."salesorderlineid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
            t."trafficlightid",
-           t."weighbridgeticketname",
+           coalesce(t.weighbridgeticketname, o.weighbridgeticketname), -- its order's receipt ref
            t."compositedeliverydate",
            t."dispatchorderid",
            t."hasdispatchorderid",
            t."dispatchordernotext",
            t."noofcaps",
-           t."salesordertypename",
+           (SELECT x.salesordertypename FROM dbo.salesordertype x WHERE x.salesordertypeid = o.salesordertypeid),
            t."salesorderno",
            t."isinstock",
            t."hastransferfromsalesorderid",
-           t."islast",
+           NOT EXISTS (SELECT 1 FROM dbo.salesorderline x WHERE x.assetid = t.assetid AND x.salesorderlineid > t.salesorderlineid), -- the asset's last line
            t."assetinstanceid",
            (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
            t."trackingcode"
-    FROM dbo."salesorderline" t
+    FROM dbo."salesorderline" t LEFT JOIN dbo.salesorder o ON o.salesorderid = t.salesorderid
     WHERE ($1 IS NULL OR t."assetid" = $1)
     ORDER BY t."salesorderlineid"
 $$;

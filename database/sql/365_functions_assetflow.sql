@@ -70,10 +70,10 @@ RETURNS SETOF dbo."usp_getsalesorderline_missingfilerefid_row" LANGUAGE sql STAB
            (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
            t."assettypeid",
            t."assettypename",
-           t."badgeclientname",
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.badgeclientid),
            t."consignmentclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."labelclientname",
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.labelclientid),
            t."manufacturerid",
            t."manufacturername",
            coalesce(t."ownerclientid", t."compositeownerclientid"),
@@ -81,7 +81,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_missingfilerefid_row" LANGUAGE sql STAB
            t."salesorderlineid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
            t."trafficlightid",
-           t."weighbridgeticketname",
+           coalesce(t.weighbridgeticketname, (SELECT o.weighbridgeticketname FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid)),
            t."checkedindate",
            t."stockcagestocklocationname",
            t."stocklayerstocklocationname",
@@ -116,19 +116,18 @@ RETURNS SETOF dbo."usp_getsalesorderline_ischeckedinservicecontractreq_row" LANG
            t."assettypeid",
            t."assettypename",
            t."badgeclientid",
-           t."badgeclientname",
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.badgeclientid),
            t."checkedindate",
            t."consignmentclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."isselected",
            t."labelclientid",
-           t."labelclientname",
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.labelclientid),
            t."locationid",
            t."manufacturerid",
            t."manufacturername",
            t."manufactureyear",
-           t."manufactureyearfrom",
-           t."manufactureyearto",
+           $10, $11, -- the years filtered on
            t."salesorderlineid",
            t."salesorderno",
            t."stockcagestocklocationname",
@@ -242,7 +241,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_moreworkreq_row" LANGUAGE sql STABLE AS
 $$;
 
 -- Asset Details' Asset Movements tab (Silos/Movement_AssetList): the movements of the asset given, of its order line
--- when one is picked.
+-- when one is picked, with their dispatch orders' numbers.
 CREATE TYPE dbo."usp_getmovement_assetlist_row" AS ("addedtext" text, "assetid" integer, "consignmentclientname" text, "fromstocklocationfullname" text, "movementid" integer, "movementtypename" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text, "salesorderlineid" integer, "hasstocktakeid" integer, "stocktakeid" integer, "stocktakeref" text, "chargeabledispatchorderid" integer, "chargeabledispatchorderno" text, "dispatchorderid" integer, "dispatchorderno" integer, "haschargeabledispatchorderid" integer, "hasdispatchorderid" integer, "hasdropdown" boolean);
 CREATE FUNCTION dbo."usp_getmovement_assetlist"("assetid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getmovement_assetlist_row" LANGUAGE sql STABLE AS $$
@@ -260,12 +259,12 @@ RETURNS SETOF dbo."usp_getmovement_assetlist_row" LANGUAGE sql STABLE AS $$
            t."stocktakeid",
            t."stocktakeref",
            t."chargeabledispatchorderid",
-           t."chargeabledispatchorderno",
+           (SELECT coalesce(x.dispatchorderno, x.dispatchorderid)::text FROM dbo.dispatchorder x WHERE x.dispatchorderid = t.chargeabledispatchorderid),
            t."dispatchorderid",
-           t."dispatchorderno",
+           (SELECT coalesce(x.dispatchorderno, x.dispatchorderid) FROM dbo.dispatchorder x WHERE x.dispatchorderid = t.dispatchorderid),
            t."haschargeabledispatchorderid",
            t."hasdispatchorderid",
-           t."hasdropdown"
+           t.stocktakeid IS NOT NULL OR t.dispatchorderid IS NOT NULL OR t.chargeabledispatchorderid IS NOT NULL -- a related item to view
     FROM dbo."movement" t
     WHERE ($1 IS NULL OR t."assetid" = $1) AND ($2 IS NULL OR t."salesorderlineid" = $2)
     ORDER BY t."movementid"
@@ -273,11 +272,11 @@ $$;
 
 -- Asset Details (Silos/Asset_Editor): the asset with the handling unit and warehouse place its cage stands in, by
 -- their stock location names; locked for destruction while a line of it is on a certificate of destruction, and off the
--- conveyor unless it is on it.
+-- conveyor unless its line is on it; its full name "serial - type", its line's lane, dispatch layer and suggested owner.
 CREATE TYPE dbo."usp_getasset_editor_row" AS ("assetfullname" text, "assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assetstoragecount" integer, "badgeclientid" integer, "compositedeliverydate" date, "consignmentclientname" text, "labelclientid" integer, "locationname" text, "manufacturerid" integer, "manufacturerserialno" text, "manufactureyear" integer, "moduleserialno" text, "salesorderlinecount" integer, "salesorderlineid" integer, "salesorderno" integer, "servicecontractname" text, "stockcagestocklocationid" integer, "assetmatchtypetrafficlightid" integer, "movementcount" integer, "isdestructionapproved" boolean, "servicecontractid" integer, "handlingunitstocklocationid" integer, "handlingunitstocklocationname" text, "isinhandlingunit" boolean, "stocklocationstocklocationname" text, "isdestroyed" boolean, "isdestructionlocked" boolean, "ownerclientname" text, "assettypename" text, "assettypeid" integer, "hasmoduleserialno" boolean, "dispatchpalletstocklocationid" integer, "conveyorstocklocationname" text, "dispatchlayerstocklocationfullname" text, "stocklayerstocklocationfullname" text, "criticalfailurecategoryname" text, "isallinstock" boolean, "trafficlightid" integer, "hasdispatchedsalesorderline" boolean, "modelgroupname" text, "suggestedownerclientname" text, "workflowtypename" text, "workflowtypetrafficlightid" integer, "isconveyor" boolean, "isnotconveyor" boolean);
 CREATE FUNCTION dbo."usp_getasset_editor"("assetid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getasset_editor_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assetfullname",
+    SELECT t.assetserialno || coalesce(' - ' || (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid), ''), -- serial - type
            t."assetid",
            t."assetmatchtypename",
            t."assetmodelid",
@@ -314,22 +313,23 @@ RETURNS SETOF dbo."usp_getasset_editor_row" LANGUAGE sql STABLE AS $$
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
            (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
            t."assettypeid",
-           t."hasmoduleserialno",
+           coalesce((SELECT coalesce(m.hasmoduleserialno, y.hasmoduleserialno) FROM dbo.assettype y LEFT JOIN dbo.assetmodel m ON m.assetmodelid = t.assetmodelid
+                     WHERE y.assettypeid = t.assettypeid), false), -- its model's (else type's) rule
            t."dispatchpalletstocklocationid",
-           t."conveyorstocklocationname",
-           t."dispatchlayerstocklocationfullname",
+           CASE WHEN l.isconveyor THEN l.conveyorstocklocationname END, -- its line's lane while on the conveyor
+           CASE WHEN l.dispatcheddate IS NULL THEN l.dispatchlayerstocklocationfullname END, -- the dispatch pallet layer it is picked onto
            t."stocklayerstocklocationfullname",
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
            t."isallinstock",
            t."trafficlightid",
-           t."hasdispatchedsalesorderline",
+           EXISTS (SELECT 1 FROM dbo.salesorderline x WHERE x.assetid = t.assetid AND x.dispatcheddate IS NOT NULL),
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
-           t."suggestedownerclientname",
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = l.suggestedownerclientid),
            (SELECT x."workflowtypename" FROM dbo."workflowtype" x WHERE x."workflowtypeid" = t."workflowtypeid"),
            t."workflowtypetrafficlightid",
-           t."isconveyor",
-           NOT t."isconveyor"
-    FROM dbo."asset" t
+           coalesce(l.isconveyor, false),
+           NOT coalesce(l.isconveyor, false) -- on the conveyor while its line is
+    FROM dbo."asset" t LEFT JOIN dbo.salesorderline l ON l.salesorderlineid = t.salesorderlineid
     WHERE ($1 IS NULL OR t."assetid" = $1)
     ORDER BY t."assetid"
 $$;

@@ -113,7 +113,7 @@ CREATE TYPE dbo."usp_getsalesorderline_audittrail_row" AS ("auditname" text, "au
 CREATE FUNCTION dbo.usp_GetSalesOrderLine_AuditTrail(salesorderlineid integer DEFAULT NULL, assetid integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_audittrail_row" LANGUAGE sql STABLE AS $$
     SELECT e.auditname, e.audittext, l.salesorderlineid, e.assetserviceitemid, coalesce(l.salesorderno, o.salesorderno, o.salesorderid),
-           l.weighbridgeticketname, l.assetid, l.consignmentclientid, e.filerefid, CASE WHEN e.filerefid IS NOT NULL THEN 1 END, NULL::integer, NULL::integer,
+           coalesce(l.weighbridgeticketname, o.weighbridgeticketname), l.assetid, l.consignmentclientid, e.filerefid, CASE WHEN e.filerefid IS NOT NULL THEN 1 END, NULL::integer, NULL::integer,
            true, left(e.notes, 50), nullif(btrim(e.notes), '') IS NOT NULL, NULL::integer, NULL::integer, e.dispatchorderid,
            CASE WHEN e.dispatchorderid IS NOT NULL THEN 1 END, CASE WHEN l.salesorderid IS NOT NULL THEN 1 END, l.salesorderid,
            CASE WHEN l.servicecontractid IS NOT NULL THEN 1 END, l.servicecontractid, NULL::integer, NULL::integer, NULL::integer, NULL::integer,
