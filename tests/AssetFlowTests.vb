@@ -247,7 +247,8 @@ Public Class AssetFlowTests
     Assert.DoesNotContain(serial(11), mineOnly)
   End Sub
 
-  ''' <summary>Assets list: Stock Item Ref is the cage ("C12"), narrowed by its Layer; the delivery dates narrow by the order's arrival.</summary>
+  ''' <summary>Assets list: Stock Item Ref is the cage ("C12"), narrowed by its Layer; the delivery dates narrow by the order's arrival,
+  ''' the status filter by the asset's status.</summary>
   <Fact>
   Public Sub AssetsListFindsTheCageRefAndLayerAndTheDeliveryDates()
     Dim order = NewOrder(_db, "AF asset list")
@@ -260,6 +261,9 @@ Public Class AssetFlowTests
     Assert.Single(serials("C" & placed.CageID, 1, Date.Today))
     Assert.Empty(serials("C" & placed.CageID, 2, Nothing))
     Assert.Empty(serials(Nothing, Nothing, Date.Today.AddDays(1)))
+    ' its Asset Status filter (no contract: Checked In Service Contract Req)
+    Assert.Single(_dal.Asset_List.Get(ConsignmentClientID:=order.ClientID, FilterAssetStatusID:=26).Data.Rows)
+    Assert.Empty(_dal.Asset_List.Get(ConsignmentClientID:=order.ClientID, FilterAssetStatusID:=9).Data.Rows)
   End Sub
 
   ''' <summary>Undo Destruction of a processed asset: the asset and its line are both Processing Complete again.</summary>

@@ -67,8 +67,8 @@ RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
     FROM dbo."asset" t -- where its cage stands: a handling unit, or a place
     LEFT JOIN dbo.stocklocation c ON c.stocklocationid = t.stockcagestocklocationid AND t.isinstock
     LEFT JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
-    CROSS JOIN LATERAL (SELECT EXISTS (SELECT 1 FROM dbo.salesorderline l WHERE l.salesorderlineid = t.salesorderlineid
-        AND l.dispatchlayerstocklocationname IS NOT NULL AND l.dispatcheddate IS NULL) AS isdispatchlayer) d
+    LEFT JOIN dbo.salesorderline l ON l.salesorderlineid = t.salesorderlineid -- its line
+    CROSS JOIN LATERAL (SELECT coalesce(l.dispatchlayerstocklocationname IS NOT NULL AND l.dispatcheddate IS NULL, false) AS isdispatchlayer) d
     WHERE ($1 IS NULL OR t."assetmodelid" = $1)
       AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
       AND ($3 IS NULL OR t."assettypeid" = $3)
@@ -78,6 +78,13 @@ RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
       AND ($11 IS NULL OR t."labelclientid" = $11)
       AND ($15 IS NULL OR t."consignmentclientid" = $15)
       AND ($6 IS NULL OR t.compositedeliverydate >= $6) AND ($7 IS NULL OR t.compositedeliverydate <= $7) -- its arrival date
+      AND ($8 IS NULL OR t.assetstatusid = $8) AND ($17 IS NULL OR EXISTS (SELECT 1 FROM dbo.servicecontract x
+           WHERE x.servicecontractid = t.servicecontractid AND x.servicetypeid = $17)) -- the status and service type asked
+      AND ($22 IS NULL OR $22 = -4 -- its line's match type, or a composite value (375)
+           OR ($22 = -5 AND l.assetmatchtypeid IS DISTINCT FROM 12) OR ($22 = -3 AND l.checkedindate IS NOT NULL)
+           OR ($22 = -2 AND NOT (coalesce(l.isforeignasset, false) OR coalesce(l.assetmatchtypeid IN (3, 4, 10, 11), false)))
+           OR ($22 = -1 AND (coalesce(l.isforeignasset, false) OR coalesce(l.assetmatchtypeid IN (3, 4, 10, 11), false)))
+           OR coalesce(l.filterassetmatchtypeid, l.assetmatchtypeid) = $22)
     ORDER BY t."assetid"
 $$;
 
