@@ -170,6 +170,11 @@ Public Class AssetFlowTests
     Assert.True(stocktake.Success, stocktake.ExtendedErrorMessage)
     Dim cage = _dal.StocktakeStockLocation_StockCage.Save(stocktake.ReturnValue, Nothing, "C" & placed.CageID)
     Assert.True(cage.Success, cage.ExtendedErrorMessage)
+    ' the asset audit sheet (its bulk copy) names the asset: Add Stocktake Asset's search says it is found in the audit
+    Scalar(_db, "INSERT INTO dbo.StocktakeAssetAuditImport (""StocktakeID"", ""AssetSerialNo"", ""RowNo"") VALUES (@p0, 'AF-STOCKTAKE', 1)", stocktake.ReturnValue)
+    Assert.True(_dal.StocktakeAssetAuditImport_Validate.Execute(stocktake.ReturnValue).Success)
+    Assert.True(_dal.StocktakeAssetAudit_Commit.Execute(stocktake.ReturnValue).Success)
+    Assert.True(_dal.Asset_StockTakeSearch.Get(cage.ReturnValue, "AF-STOCKTAKE").Data.Rows(0).Field(Of Boolean)(Silos.Asset_StockTakeSearch.Fields.ISALLFOUNDINASSETAUDIT))
     Dim scanned = _dal.StocktakeAsset.Save(Nothing, Nothing, "AF-STOCKTAKE", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, cage.ReturnValue, Nothing, Nothing, Nothing, Nothing, Nothing)
     Assert.True(scanned.Success, scanned.ExtendedErrorMessage)
 

@@ -551,7 +551,8 @@ RETURNS SETOF dbo."usp_getasset_stocktakesearch_row" LANGUAGE sql STABLE AS $$
            t."servicecontractid",
            t."parentstocklocationfullname",
            (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."isallfoundinassetaudit",
+           EXISTS (SELECT 1 FROM dbo.stocktakeassetaudit d JOIN dbo.stocktakestocklocation k ON k.stocktakeid = d.stocktakeid
+                   WHERE k.stocktakestocklocationid = $1 AND d.assetid = t.assetid), -- in its stocktake's asset audit (245)
            (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = t."modelgroupid"),
            t."consignmentclientid",
            coalesce(l.isforeignasset, false),
