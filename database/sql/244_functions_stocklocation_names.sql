@@ -528,10 +528,10 @@ RETURNS SETOF dbo."usp_getasset_stocktakesearch_row" LANGUAGE sql STABLE AS $$
            t."badgeclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."hascheckinphoto",
-           coalesce(m.hasmoduleserialno, y.hasmoduleserialno, false), -- its model's (else type's) rule
+           coalesce(y.hasmoduleserialno, false), -- its type's rule, as the stocktake asset's (422)
            coalesce(c.isassetmodelreq, false), -- what its service contract requires
            coalesce(c.isbadgeclientreq, false),
-           coalesce(c.ismoduleserialnoreq AND coalesce(m.hasmoduleserialno, y.hasmoduleserialno), false),
+           coalesce(c.ismoduleserialnoreq AND y.hasmoduleserialno, false),
            coalesce(c.islabelclientreq, false),
            coalesce(c.ismanufacturerserialnoreq, false),
            coalesce(c.ismoduleserialnoreq, false),
@@ -568,7 +568,7 @@ RETURNS SETOF dbo."usp_getasset_stocktakesearch_row" LANGUAGE sql STABLE AS $$
            t."isinternalstockcagereq",
            coalesce(y.isgasregulator, false)
     FROM dbo."asset" t LEFT JOIN dbo.salesorderline l ON l.salesorderlineid = t.salesorderlineid
-    LEFT JOIN dbo.assettype y ON y.assettypeid = t.assettypeid LEFT JOIN dbo.assetmodel m ON m.assetmodelid = t.assetmodelid
+    LEFT JOIN dbo.assettype y ON y.assettypeid = t.assettypeid
     LEFT JOIN dbo.servicecontract c ON c.servicecontractid = t.servicecontractid
     WHERE ($2 IS NULL OR upper(t."assetserialno") = upper(btrim($2)))
     ORDER BY t."assetid"

@@ -313,8 +313,7 @@ RETURNS SETOF dbo."usp_getasset_editor_row" LANGUAGE sql STABLE AS $$
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
            (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
            t."assettypeid",
-           coalesce((SELECT coalesce(m.hasmoduleserialno, y.hasmoduleserialno) FROM dbo.assettype y LEFT JOIN dbo.assetmodel m ON m.assetmodelid = t.assetmodelid
-                     WHERE y.assettypeid = t.assettypeid), false), -- its model's (else type's) rule
+           coalesce((SELECT m.hasmoduleserialno FROM dbo.assetmodel m WHERE m.assetmodelid = t.assetmodelid), false), -- its model's, as the screen's model choice
            t."dispatchpalletstocklocationid",
            CASE WHEN l.isconveyor THEN l.conveyorstocklocationname END, -- its line's lane while on the conveyor
            CASE WHEN l.dispatcheddate IS NULL THEN l.dispatchlayerstocklocationfullname END, -- the dispatch pallet layer it is picked onto
