@@ -465,6 +465,52 @@ Public Class OrdersTests
     Assert.Equal({CStr(Scalar(_db, "SELECT SalesOrderNo FROM dbo.SalesOrder WHERE SalesOrderID = @p0", b)), cage, cage & " - L1"}, {pending.Field(Of String)("PendingTransferSalesOrderNo"), pending.Field(Of String)("StockCageStockLocationName"), pending.Field(Of String)("StockLayerStockLocationFullName")})
   End Sub
 
+  ''' <summary>A consignment order as Add Consignment and Order Details save it: when it was ordered, who added and last
+  ''' updated it; on a load without dates of its own, the load's scheduled dates (Details and the list); a Service Contract
+  ''' Transfer of an Owner client by invoice group reads as an open transfer, not incoming nor receivable, its transfer
+  ''' lines with their asset type; an incoming order can be received once confirmed.</summary>
+  <Fact>
+  Public Sub ConsignmentOrderReadsWhenAndWhoSavedItItsLoadsDatesAndItsTypesFlags()
+    Dim dal = OpenDataLayer(_db)
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim client = NewOrder(_db, "Saved order " & tag)
+    Scalar(_db, "UPDATE dbo.Client SET IsOwner = true WHERE ClientID = @p0", client.ClientID)
+    Dim load = CInt(dal.SalesOrderLoad.Save(Nothing, "SO-" & tag, Nothing, 2, Nothing, Nothing, "KX21", #2027-03-18#, #2027-03-22#).ReturnValue)
+    Dim save = Function(orderId As Integer?, type As Integer) dal.SalesOrder.Save(client.ClientID, Nothing, orderId, False, Nothing, Nothing, 1, False, Nothing, Nothing, type, Nothing, load, Nothing, Nothing, 2)
+    Dim saved = save(Nothing, 3)
+    Assert.True(saved.Success, saved.ErrorMessage)
+    Dim id = CInt(saved.ReturnValue)
+    Scalar(_db, "UPDATE dbo.SalesOrder SET LastUpdatedText = NULL WHERE SalesOrderID = @p0", id)
+    Assert.True(save(id, 3).Success)
+    dal.ExpireAllCache()
+
+    Dim order = dal.SalesOrder.Get(id).Data.Rows(0)
+    Dim today = Date.Now.ToString("dd/MM/yyyy")
+    Assert.Equal(Date.Today, order.Field(Of Date)("OrderDateTime").Date)
+    Assert.Contains(today, order.Field(Of String)("AddedText"))
+    Assert.Contains(today, order.Field(Of String)("LastUpdatedText"))
+    Assert.Equal({#2027-03-18#, #2027-03-22#}, {order.Field(Of Date)("ScheduledCollectionDate"), order.Field(Of Date)("ScheduledDeliveryDate")})
+    Assert.EndsWith(" - Saved order " & tag, order.Field(Of String)("SalesOrderFullName"))
+    Dim flags = {"IsTransfer", "IsServiceContractTransfer", "IsOpenTransfer", "IsNotIncoming", "IsIncoming", "IsRepatriationTransfer", "IsConsignmentClientOwner", "IsInvoiceGroup"}
+    Assert.Equal({True, True, True, True, False, False, True, True}, flags.Select(Function(f) order.Field(Of Boolean)(f)))
+    Dim listed = dal.SalesOrder_List.Get(SalesOrderLoadID:=load).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({#2027-03-18#, #2027-03-22#}, {listed.Field(Of Date)("ScheduledCollectionDate"), listed.Field(Of Date)("CompositeDeliveryDate")})
+    Assert.False(listed.Field(Of Boolean)("CanHaveDelivery"))
+
+    Dim incoming = NewOrder(_db, "Saved incoming " & tag)
+    CheckIn(dal, incoming.SalesOrderID, NewCage(_db), "SOT-" & tag)
+    Dim line = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", "SOT-" & tag))
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET AssetTypeID = 1 WHERE SalesOrderLineID = @p0", line)
+    Assert.True(dal.SalesOrderTransferLine_Add.Execute(id, line).Success)
+    Assert.Equal(CStr(Scalar(_db, "SELECT AssetTypeName FROM dbo.AssetType WHERE AssetTypeID = 1")),
+                 dal.SalesOrderTransferLine_List.Get(id).Data.Rows(0).Field(Of String)("AssetType"))
+    Dim receivable = Function() dal.SalesOrder_List.Get(ConsignmentClientID:=incoming.ClientID).Data.Rows.Cast(Of DataRow)().Single().Field(Of Boolean)("CanHaveDelivery")
+    Assert.False(receivable())
+    Assert.True(dal.SalesOrder_Confirm.Execute(incoming.SalesOrderID, False).Success)
+    dal.ExpireAllCache()
+    Assert.True(receivable())
+  End Sub
+
   ''' <summary>Client.Details shows the client's main address (Address.Editor) and its key contact (Contact.Editor).</summary>
   <Fact>
   Public Sub ClientShowsItsMainAddressAndKeyContact()
@@ -578,6 +624,37 @@ Public Class OrdersTests
     Assert.Equal({False, False}, flags(Nothing))
     Scalar(_db, "INSERT INTO dbo.UndoRepatAssetActionImport (""RowNo"", ""AssetSerialNo"", ""OwnerClientID"") VALUES (2, 'UNDO-' || @p0, @p1)", order.SalesOrderID, order.ClientID)
     Assert.Equal({False, True}, flags(order.ClientID))
+  End Sub
+
+End Class
+
+''' <summary>Consignment Order Details in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
+<Collection("database")>
+Public Class OrdersScreenTests
+  Implements IClassFixture(Of LoggedInWindow)
+
+  Private ReadOnly _db As DatabaseFixture
+  Private ReadOnly _form As GALROREN.Main.Screens.MainForm
+
+  Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
+    window.LogIn(db)
+    _db = db
+    _form = window.Form
+  End Sub
+
+  ''' <summary>A Service Contract Transfer order, added as Add Consignment saves it, opens its Transfer Assets tab.</summary>
+  <Fact>
+  Public Sub ServiceContractTransferOrderOpensItsTransferAssetsTab()
+    Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
+    Dim client = NewOrder(_db, "Transfer tab " & Guid.NewGuid().ToString("N").Substring(0, 8)).ClientID
+    Dim id = dal.SalesOrder.Save(client, Nothing, Nothing, False, Nothing, Nothing, Nothing, False, Nothing, Nothing, 3, Nothing, Nothing, Nothing, Nothing, 1).ReturnValue
+    Dim screen = Ui.OpenScreen(Of GALROREN.Main.Screens.SalesOrder.Details.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrder.Details.Configuration), New GALROREN.Main.Screens.SalesOrder.Details.SpawnParameters With {.SalesOrderID = id}, False))
+    Ui.WaitUntil(Function() Ui.OnUI(_form, Function() screen.SalesOrderID.HasValue), "the order to load")
+    Assert.Equal("SalesOrderTransferLine", Ui.OnUI(_form, Function()
+                                                               screen.Tabs.SelectTab("SalesOrderTransferLine")
+                                                               Return screen.Tabs.SelectedTab
+                                                           End Function))
   End Sub
 
 End Class

@@ -14,7 +14,11 @@ ALTER TABLE dbo.servicecontract ALTER COLUMN ispending SET DEFAULT true, ALTER C
     ALTER COLUMN trafficlightid SET DEFAULT 2;
 
 -- The order's cancelled text is a text (when it was cancelled), as SalesOrder.Details reads it; usp_GetSalesOrder
--- is the generated one with that column so typed.
+-- is the generated one with that column so typed, and what the order's own rows say of it: its type's flags (Incoming,
+-- Transfer, Repatriation Transfer; types 3, 5, 6, 7 by name; an open transfer until complete or cancelled), its load's
+-- scheduled dates where it has none, its foreign asset lines (match types 3, 4, 10, as the summary report counts them),
+-- whether its lines come under Disposal, Repatriation or Triage Refurbishment, an Owner consignment client, an invoice
+-- group requirement and the system's THN (by box) setting.
 DO $$ BEGIN
     IF (SELECT data_type FROM information_schema.columns WHERE table_schema = 'dbo' AND table_name = 'salesorder'
         AND column_name = 'cancelledtext') = 'boolean' THEN
@@ -32,11 +36,11 @@ RETURNS SETOF dbo."usp_getsalesorder_row" LANGUAGE sql STABLE AS $$
            t."salesorderid",
            (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."salesorderid" = t."salesorderid"),
            t."salesorderno",
-           t."scheduledcollectiondate",
-           t."scheduleddeliverydate",
+           coalesce(t."scheduledcollectiondate", l."scheduledcollectiondate"),
+           coalesce(t."scheduleddeliverydate", l."scheduleddeliverydate"),
            t."unloadedweight",
            t."weighbridgeticketno",
-           t."salesorderfullname",
+           coalesce(t."salesorderfullname", t."salesorderno" || ' - ' || (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid")),
            t."orderdatetime",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
@@ -53,10 +57,10 @@ RETURNS SETOF dbo."usp_getsalesorder_row" LANGUAGE sql STABLE AS $$
            t."confirmedtext",
            t."lastupdatedtext",
            t."weighbridgeticketname",
-           t."salesorderlineforeignassetcount",
+           (SELECT count(*)::int FROM dbo."salesorderline" x WHERE x."salesorderid" = t."salesorderid" AND x."assetmatchtypeid" IN (3, 4, 10)),
            t."locationid",
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
-           t."istransfer",
+           t."istransfer" OR y."istransfer",
            t."salesorderlineimport_invalidcount",
            t."salesorderlineimport_validcount",
            t."hasinvalidimport",
@@ -65,9 +69,9 @@ RETURNS SETOF dbo."usp_getsalesorder_row" LANGUAGE sql STABLE AS $$
            t."hassalesorderline",
            t."hasnosalesorderlineimport",
            t."hassalesorderlineimport",
-           t."hasnodisposal",
-           t."hasnorepatriation",
-           t."hasnotriagerefurbishment",
+           NOT (1 = ANY (s.servicetypeids)),
+           NOT (2 = ANY (s.servicetypeids)),
+           NOT (3 = ANY (s.servicetypeids)),
            t."disposalreportsenttext",
            t."repatriationreportsenttext",
            t."triageconsignmentreportsenttext",
@@ -88,21 +92,21 @@ RETURNS SETOF dbo."usp_getsalesorder_row" LANGUAGE sql STABLE AS $$
            t."hassalesordertransferlineimport",
            t."hasvalidtransferimport",
            t."hassalesordertransferline",
-           t."isopentransfer",
+           t."isopentransfer" OR (y."istransfer" AND coalesce(t."salesorderstatusid", 1) NOT IN (4, 7, 9, 10, 12)),
            t."salesordertypeid",
            (SELECT x."salesordertypename" FROM dbo."salesordertype" x WHERE x."salesordertypeid" = t."salesordertypeid"),
            (SELECT x."salesorderstatusname" FROM dbo."salesorderstatus" x WHERE x."salesorderstatusid" = t."salesorderstatusid"),
-           t."isincoming",
-           t."isconsignmentclientowner",
-           t."isrepatriationtransfer",
-           t."isservicecontracttransfer",
+           y."isincoming",
+           coalesce((SELECT x."isowner" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"), false),
+           y."isrepatriationtransfer",
+           y."salesordertypeid" = 3,
            t."repatriatedfromclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."repatriatedfromclientid"),
            (SELECT count(*)::int FROM dbo."salesorderfile" x WHERE x."salesorderid" = t."salesorderid"),
-           t."isquarantinetransferadd",
-           t."isquarantinetransferremove",
+           t."isquarantinetransferadd" OR y."salesordertypeid" = 5,
+           t."isquarantinetransferremove" OR y."salesordertypeid" = 6,
            (SELECT count(*)::int FROM dbo."salesorderassettype" x WHERE x."salesorderid" = t."salesorderid"),
-           t."isinvalidservicecontracttransfer",
+           y."salesordertypeid" = 7,
            EXISTS (SELECT 1 FROM dbo."contact" c WHERE c."clientid" = t."consignmentclientid" AND c."isconsignmentsummaryrecipient"
                    AND c."isactive" AND nullif(btrim(c."emailaddress"), '') IS NOT NULL),
            EXISTS (SELECT 1 FROM dbo."contact" c WHERE c."clientid" = t."originatorclientid" AND c."isconsignmentsummaryrecipient"
@@ -112,13 +116,19 @@ RETURNS SETOF dbo."usp_getsalesorder_row" LANGUAGE sql STABLE AS $$
            t."transportcost",
            t."clientinvoicegroupid",
            t."clientinvoicegrouptypeid",
-           t."isinvoicegroup",
+           coalesce((SELECT x."isinvoicegroup" FROM dbo."clientinvoicegrouptype" x WHERE x."clientinvoicegrouptypeid" = t."clientinvoicegrouptypeid"), false),
            t."isconfirmed",
            t."isnotconfirmed",
-           t."isthn",
-           t."isthnandisincoming",
-           t."isnotincoming"
+           g."isthn",
+           g."isthn" AND y."isincoming",
+           NOT y."isincoming"
     FROM dbo."salesorder" t
+    LEFT JOIN dbo."salesorderload" l ON l."salesorderloadid" = t."salesorderloadid"
+    JOIN dbo."salesordertype" y ON y."salesordertypeid" = coalesce(t."salesordertypeid", 1)
+    CROSS JOIN LATERAL (SELECT coalesce((SELECT x."isthn" FROM dbo."config" x ORDER BY x."configid" LIMIT 1), false) AS "isthn") g
+    CROSS JOIN LATERAL (SELECT array(SELECT DISTINCT k."servicetypeid" FROM dbo."salesorderline" x
+                                     JOIN dbo."servicecontract" k ON k."servicecontractid" = x."servicecontractid"
+                                     WHERE x."salesorderid" = t."salesorderid") AS servicetypeids) s
     WHERE ($1 IS NULL OR t."salesorderid" = $1)
     ORDER BY t."salesorderid"
 $$;

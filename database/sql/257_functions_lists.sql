@@ -3,9 +3,11 @@
 -- 210_functions_silos.sql leaves these procedures to this file.
 
 -- FilterSalesOrderStatusID is a SalesOrderStatus, or -1 all not cancelled, -2 all not complete (cancelled, order
--- complete or fully invoiced); the delivery dates are the actual delivery date, else the scheduled one; DBSearchText
--- is a consignment number or a receipt (weighbridge ticket) reference. The two composite values are offered by the
--- status filter (usp_GetSalesOrderStatus), which the list preselects at -2.
+-- complete or fully invoiced); the delivery dates are the actual delivery date, else the scheduled one (the order's, else
+-- its load's, as the load's orders list has it, 426); DBSearchText is a consignment number or a receipt (weighbridge
+-- ticket) reference. Receive Consignment (CanHaveDelivery) is open to an incoming order as Order Details' delivery button
+-- is: not by box (THN), not Open, Check In Complete, Processed, Cancelled, Order Complete or Transferred. The two
+-- composite values are offered by the status filter (usp_GetSalesOrderStatus), which the list preselects at -2.
 INSERT INTO dbo.salesorderstatus (salesorderstatusid, salesorderstatusname) VALUES (-1, 'All Not Cancelled'),
     (-2, 'All Not Complete')
 ON CONFLICT (salesorderstatusid) DO NOTHING;
@@ -16,14 +18,14 @@ CREATE FUNCTION dbo.usp_GetSalesOrder_List(DeliveryFromDate date DEFAULT NULL, D
         IsChargeable boolean DEFAULT NULL, SalesOrderTypeID integer DEFAULT NULL, SalesOrderLoadID integer DEFAULT NULL,
         ClientInvoiceGroupID integer DEFAULT NULL, ClientInvoiceGroupTypeID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorder_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t.canhavedelivery, t.clientinvoicegroupid,
+    SELECT y.isincoming AND NOT g.isthn AND coalesce(t.salesorderstatusid, 1) NOT IN (1, 4, 6, 7, 9, 10), t.clientinvoicegroupid,
            (SELECT x.clientinvoicegroupname FROM dbo.clientinvoicegroup x WHERE x.clientinvoicegroupid = t.clientinvoicegroupid),
            t.clientinvoicegrouptypeid,
            (SELECT x.clientinvoicegrouptypename FROM dbo.clientinvoicegrouptype x WHERE x.clientinvoicegrouptypeid = t.clientinvoicegrouptypeid),
-           coalesce(t.actualdeliverydatetime::date, t.scheduleddeliverydate), t.consignmentclientid,
+           coalesce(t.actualdeliverydatetime::date, t.scheduleddeliverydate, l.scheduleddeliverydate), t.consignmentclientid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid),
            t.deliverypalletcount, t.expectedpalletcount, t.salesorderstatusid, t.ischargeable, t.isnonconforming,
-           (SELECT l.loadno FROM dbo.salesorderload l WHERE l.salesorderloadid = t.salesorderloadid), t.locationid,
+           l.loadno, t.locationid,
            (SELECT x.locationname FROM dbo.location x WHERE x.locationid = t.locationid),
            coalesce(t.orderdatetime::date, t.orderdate), t.originatorclientid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.originatorclientid),
@@ -35,10 +37,13 @@ RETURNS SETOF dbo."usp_getsalesorder_list_row" LANGUAGE sql STABLE AS $$
            (SELECT x.salesorderstatusname FROM dbo.salesorderstatus x WHERE x.salesorderstatusid = t.salesorderstatusid),
            t.salesordertypeid,
            (SELECT x.salesordertypename FROM dbo.salesordertype x WHERE x.salesordertypeid = t.salesordertypeid),
-           t.scheduledcollectiondate, left(t.ordernotes, 50), t.trafficlightid, t.unloadedweight, t.weighbridgeticketname
+           coalesce(t.scheduledcollectiondate, l.scheduledcollectiondate), left(t.ordernotes, 50), t.trafficlightid, t.unloadedweight, t.weighbridgeticketname
     FROM dbo.salesorder t
-    WHERE ($1 IS NULL OR coalesce(t.actualdeliverydatetime::date, t.scheduleddeliverydate) >= $1)
-      AND ($2 IS NULL OR coalesce(t.actualdeliverydatetime::date, t.scheduleddeliverydate) <= $2)
+    LEFT JOIN dbo.salesorderload l ON l.salesorderloadid = t.salesorderloadid
+    JOIN dbo.salesordertype y ON y.salesordertypeid = coalesce(t.salesordertypeid, 1)
+    CROSS JOIN LATERAL (SELECT coalesce((SELECT x.isthn FROM dbo.config x ORDER BY x.configid LIMIT 1), false) AS isthn) g
+    WHERE ($1 IS NULL OR coalesce(t.actualdeliverydatetime::date, t.scheduleddeliverydate, l.scheduleddeliverydate) >= $1)
+      AND ($2 IS NULL OR coalesce(t.actualdeliverydatetime::date, t.scheduleddeliverydate, l.scheduleddeliverydate) <= $2)
       AND ($3 IS NULL OR t.consignmentclientid = $3)
       AND ($4 IS NULL OR t.originatorclientid = $4)
       AND ($5 IS NULL OR CASE $5 WHEN -1 THEN t.salesorderstatusid IS DISTINCT FROM 7

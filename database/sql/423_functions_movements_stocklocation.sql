@@ -337,11 +337,12 @@ RETURNS SETOF dbo."usp_getstocklocationmovement_stocktakelist_row" LANGUAGE sql 
 $$;
 
 -- Silos/SalesOrderTransferLine_List: a transfer order's lines with their asset's current status, order no and stock layer
--- (from the order line transferred) and the contract they are transferred to.
+-- (from the order line transferred) and the contract they are transferred to; its asset type by name.
 CREATE TYPE dbo."usp_getsalesordertransferline_list_row" AS ("assettype" text, "breakdescription" text, "id" integer, "importid" integer, "linecreatedby" text, "linecreateddate" date, "linemodifiedby" text, "linemodifieddate" date, "newassetlifeenddate" date, "newassetowner" text, "newassetstocklocation" text, "newassetstocklocationcategory" text, "newservicecontract" text, "serialno" text, "systemstatus" text, "canblankbreakdescription" boolean, "canblanknewassetlifeenddate" boolean, "canblanknewassetowner" boolean, "canblanknewassetstocklocation" boolean, "canblanknewassetstocklocationcategory" boolean, "canblanknewservicecontract" boolean, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypename" text, "manufacturername" text, "ownerclientname" text, "salesorderid" integer, "salesorderno" integer, "salesordertransferlineid" integer, "servicecontractid" integer, "transferfromsalesorderlineid" integer, "assettypeid" integer, "assetid" integer, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "hastransfertoservicecontract" boolean, "assetmodelid" integer, "suggestedownerclientid" integer, "stocklayerstocklocationfullname" text, "suggestedownerclientname" text, "transfertoservicecontractname" text);
 CREATE FUNCTION dbo."usp_getsalesordertransferline_list"("salesorderid" integer DEFAULT NULL, "assettypeid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesordertransferline_list_row" LANGUAGE sql STABLE AS $$
-    SELECT t."assettype", t."breakdescription", t."id", t."importid", t."linecreatedby", t."linecreateddate", t."linemodifiedby",
+    SELECT coalesce(t."assettype", (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid")),
+           t."breakdescription", t."id", t."importid", t."linecreatedby", t."linecreateddate", t."linemodifiedby",
            t."linemodifieddate", t."newassetlifeenddate", t."newassetowner", t."newassetstocklocation", t."newassetstocklocationcategory",
            t."newservicecontract", t."serialno", t."systemstatus", t."canblankbreakdescription", t."canblanknewassetlifeenddate",
            t."canblanknewassetowner", t."canblanknewassetstocklocation", t."canblanknewassetstocklocationcategory", t."canblanknewservicecontract",

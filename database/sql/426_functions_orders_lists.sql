@@ -106,15 +106,15 @@ RETURNS SETOF dbo."usp_getsalesorder_add_row" LANGUAGE sql STABLE AS $$
     ORDER BY t.salesorderid
 $$;
 
--- Silos/SalesOrderType: IsUserOption keeps the types an order can be added as. (SalesOrderID belongs to another
--- Silo of the same file and is not sent.)
+-- Silos/SalesOrderType: IsUserOption keeps the types an order can be added as; SalesOrderID the order's own type.
 CREATE TYPE dbo."usp_getsalesordertype_row" AS ("salesordertypeid" integer, "salesordertypename" text, "isincoming" boolean, "istransfer" boolean, "isrepatriationtransfer" boolean, "isuseroption" boolean, "assetserialno" text, "assettypename" text, "rowno" integer, "salesorderid" integer, "importtransferorderlineid" integer, "servicecontractname" text);
 CREATE FUNCTION dbo."usp_getsalesordertype"("salesordertypeid" integer DEFAULT NULL, "isuseroption" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesordertype_row" LANGUAGE sql STABLE AS $$
     SELECT t.salesordertypeid, t.salesordertypename, t.isincoming, t.istransfer, t.isrepatriationtransfer, t.isuseroption,
-           NULL::text, NULL::text, NULL::integer, NULL::integer, NULL::integer, NULL::text
+           NULL::text, NULL::text, NULL::integer, $3, NULL::integer, NULL::text
     FROM dbo.salesordertype t
     WHERE ($1 IS NULL OR t.salesordertypeid = $1) AND (NOT coalesce($2, false) OR t.isuseroption)
+      AND ($3 IS NULL OR t.salesordertypeid = (SELECT o.salesordertypeid FROM dbo.salesorder o WHERE o.salesorderid = $3))
     ORDER BY t.salesordertypeid
 $$;
 
