@@ -447,7 +447,8 @@ Public Class OrdersTests
   End Sub
 
   ''' <summary>Service Contract Transfer: the lines offered are the client's in stock on the current order and contract asked,
-  ''' not one already pending a transfer when so filtered, each with where it stands.</summary>
+  ''' not one already pending a transfer when so filtered, each with where it stands and the transfer order it is offered for
+  ''' (the one its Save adds it to).</summary>
   <Fact>
   Public Sub ServiceContractTransferOffersTheClientsLinesInStockOfTheCurrentOrder()
     Dim dal = OpenDataLayer(_db)
@@ -461,6 +462,7 @@ Public Class OrdersTests
     Dim offered = Function(current As Integer?, notPending As Boolean) dal.SalesOrderLine_ServiceContractTransferList.Get(ConsignmentClientID:=a.ClientID, CurrentSalesOrderID:=current, IsNotPendingTransfer:=notPending).Data.AsEnumerable()
     Assert.Equal(3, offered(Nothing, False).Count())
     Assert.Equal({"SCT1-" & a.SalesOrderID}, offered(a.SalesOrderID, True).Select(Function(r) r.Field(Of String)("AssetSerialNo")))
+    Assert.Equal(b, dal.SalesOrderLine_ServiceContractTransferList.Get(ConsignmentClientID:=a.ClientID, CurrentSalesOrderID:=a.SalesOrderID, IsNotPendingTransfer:=True, SalesOrderID:=b).Data.Rows(0).Field(Of Integer)("SalesOrderID"))
     Dim pending = offered(a.SalesOrderID, False).Single(Function(r) r.Field(Of Boolean)("IsPendingTransfer"))
     Assert.Equal({CStr(Scalar(_db, "SELECT SalesOrderNo FROM dbo.SalesOrder WHERE SalesOrderID = @p0", b)), cage, cage & " - L1"}, {pending.Field(Of String)("PendingTransferSalesOrderNo"), pending.Field(Of String)("StockCageStockLocationName"), pending.Field(Of String)("StockLayerStockLocationFullName")})
   End Sub

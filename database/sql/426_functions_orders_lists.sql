@@ -470,7 +470,7 @@ $$;
 -- Silos/SalesOrderLine_ServiceContractTransferList (a Service Contract Transfer order's lines to add): the client's
 -- lines in stock by the screen's filters, as Add All takes them (256's SalesOrderLine_InStockByFilters: the current
 -- order and contract are the line's own), IsNotPendingTransfer leaving out those already pending a transfer; each with
--- its current contract, its pending transfer order and where it stands.
+-- its current contract, its pending transfer order and where it stands; SalesOrderID the transfer order they are for.
 CREATE TYPE dbo."usp_getsalesorderline_servicecontracttransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_servicecontracttransferlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isnotpendingtransfer" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_servicecontracttransferlist_row" LANGUAGE sql STABLE AS $$
@@ -486,7 +486,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_servicecontracttransferlist_row" LANGUA
            (SELECT x.manufacturername FROM dbo.manufacturer x WHERE x.manufacturerid = t.manufacturerid),
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid), t.pendingtransfersalesorderid,
            (SELECT o.salesorderno::text FROM dbo.salesorder o WHERE o.salesorderid = t.pendingtransfersalesorderid),
-           t.salesorderid, t.salesorderlineid, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid),
+           coalesce($11, t.salesorderid), t.salesorderlineid, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid),
            dbo.stocklocation_fullname(t.stockcagestocklocationid), t.trafficlightid, t.criticalfailurecategoryid,
            (SELECT x.failurecategoryname FROM dbo.failurecategory x WHERE x.failurecategoryid = t.criticalfailurecategoryid),
            dbo.stocklocation_fullname(t.stocklayerstocklocationid)

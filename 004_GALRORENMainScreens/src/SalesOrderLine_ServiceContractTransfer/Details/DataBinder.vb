@@ -500,8 +500,8 @@ Namespace SalesOrderLine_ServiceContractTransfer.Details
 					' row is tried, and the counts record the outcome.
 					For Each changedRow In changedRows
 						Dim pr As ProcResult
-						' Uses the row's own SalesOrderID and SalesOrderLineID, not the screen's
-						' order ID.
+						' Uses the row's own SalesOrderID (the transfer order the list was read for) and
+						' SalesOrderLineID.
 						pr = APSV.DataLayer.SalesOrderTransferLine_Add.Execute(CType(changedRow.Field(Of Integer?)(DAL.Silos.SalesOrderLine_ServiceContractTransferList.Fields.SalesOrderID), Integer?), CType(changedRow.Field(Of Integer?)(DAL.Silos.SalesOrderLine_ServiceContractTransferList.Fields.SalesOrderLineID), Integer?))
 						If Not pr.Success Then
 							' Validation failures are only shown on the row. Other failures are
