@@ -106,15 +106,15 @@ RETURNS SETOF dbo."usp_getsalesorder_add_row" LANGUAGE sql STABLE AS $$
     ORDER BY t.salesorderid
 $$;
 
--- Silos/SalesOrderType: IsUserOption keeps the types an order can be added as. (SalesOrderID belongs to another
--- Silo of the same file and is not sent.)
+-- Silos/SalesOrderType: IsUserOption keeps the types an order can be added as; SalesOrderID the order's own type.
 CREATE TYPE dbo."usp_getsalesordertype_row" AS ("salesordertypeid" integer, "salesordertypename" text, "isincoming" boolean, "istransfer" boolean, "isrepatriationtransfer" boolean, "isuseroption" boolean, "assetserialno" text, "assettypename" text, "rowno" integer, "salesorderid" integer, "importtransferorderlineid" integer, "servicecontractname" text);
 CREATE FUNCTION dbo."usp_getsalesordertype"("salesordertypeid" integer DEFAULT NULL, "isuseroption" boolean DEFAULT NULL, "salesorderid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesordertype_row" LANGUAGE sql STABLE AS $$
     SELECT t.salesordertypeid, t.salesordertypename, t.isincoming, t.istransfer, t.isrepatriationtransfer, t.isuseroption,
-           NULL::text, NULL::text, NULL::integer, NULL::integer, NULL::integer, NULL::text
+           NULL::text, NULL::text, NULL::integer, $3, NULL::integer, NULL::text
     FROM dbo.salesordertype t
     WHERE ($1 IS NULL OR t.salesordertypeid = $1) AND (NOT coalesce($2, false) OR t.isuseroption)
+      AND ($3 IS NULL OR t.salesordertypeid = (SELECT o.salesordertypeid FROM dbo.salesorder o WHERE o.salesorderid = $3))
     ORDER BY t.salesordertypeid
 $$;
 
@@ -470,7 +470,7 @@ $$;
 -- Silos/SalesOrderLine_ServiceContractTransferList (a Service Contract Transfer order's lines to add): the client's
 -- lines in stock by the screen's filters, as Add All takes them (256's SalesOrderLine_InStockByFilters: the current
 -- order and contract are the line's own), IsNotPendingTransfer leaving out those already pending a transfer; each with
--- its current contract, its pending transfer order and where it stands.
+-- its current contract, its pending transfer order and where it stands; SalesOrderID the transfer order they are for.
 CREATE TYPE dbo."usp_getsalesorderline_servicecontracttransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientid" integer, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_servicecontracttransferlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isnotpendingtransfer" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_servicecontracttransferlist_row" LANGUAGE sql STABLE AS $$
@@ -486,7 +486,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_servicecontracttransferlist_row" LANGUA
            (SELECT x.manufacturername FROM dbo.manufacturer x WHERE x.manufacturerid = t.manufacturerid),
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid), t.pendingtransfersalesorderid,
            (SELECT o.salesorderno::text FROM dbo.salesorder o WHERE o.salesorderid = t.pendingtransfersalesorderid),
-           t.salesorderid, t.salesorderlineid, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid),
+           coalesce($11, t.salesorderid), t.salesorderlineid, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid),
            dbo.stocklocation_fullname(t.stockcagestocklocationid), t.trafficlightid, t.criticalfailurecategoryid,
            (SELECT x.failurecategoryname FROM dbo.failurecategory x WHERE x.failurecategoryid = t.criticalfailurecategoryid),
            dbo.stocklocation_fullname(t.stocklayerstocklocationid)
