@@ -163,7 +163,8 @@ RETURNS TABLE (kind integer, lineid integer, invoicelineno integer, invoicelinet
           WHERE d.clientinvoiceid = $1) x
 $$;
 
--- A new invoice of a client, to which the caller attaches lines.
+-- A new invoice of a client, to which the caller attaches lines; its Invoicing Requirement (Enums.ClientInvoiceGroupType)
+-- is Manual, Invoice Group, Separate (a consignment order's) or else General Invoicing.
 CREATE FUNCTION dbo.ClientInvoice_New(ClientID integer, SalesOrderID integer, ClientInvoiceGroupID integer, IsManual boolean,
         ClientPORef text)
 RETURNS integer LANGUAGE plpgsql AS $$
@@ -171,14 +172,19 @@ DECLARE
     v_id integer;
 BEGIN
     INSERT INTO dbo.clientinvoice AS c (clientid, salesorderid, salesorderno, clientinvoicegroupid, ismanual, isnotmanual,
-            isseparate, isinvoicegroup, clientporef, invoicedate, statementdate, fulladdress, lastupdatedtext)
+            isseparate, isinvoicegroup, clientinvoicegrouptypeid, clientporef, invoicedate, statementdate, fulladdress, lastupdatedtext)
     SELECT $1, $2, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = $2), $3, $4, NOT $4,
-           $2 IS NOT NULL, $3 IS NOT NULL, $5, current_date, current_date,
+           $2 IS NOT NULL, $3 IS NOT NULL, CASE WHEN $4 THEN 4 WHEN $3 IS NOT NULL THEN 2 WHEN $2 IS NOT NULL THEN 3 ELSE 1 END,
+           $5, current_date, current_date,
            dbo.Client_FullAddress($1), -- the client's main address (251)
            to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
     RETURNING c.clientinvoiceid INTO v_id;
     RETURN v_id;
 END $$;
+
+UPDATE dbo.clientinvoice c SET clientinvoicegrouptypeid = CASE WHEN c.ismanual THEN 4 WHEN c.clientinvoicegroupid IS NOT NULL THEN 2
+                                                               WHEN c.salesorderid IS NOT NULL THEN 3 ELSE 1 END
+WHERE c.clientinvoicegrouptypeid IS NULL;
 
 -- A client with no client price cannot be invoiced for activity.
 CREATE FUNCTION dbo.Client_CheckHasPrice(ClientID integer)
