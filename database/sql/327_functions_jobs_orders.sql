@@ -26,10 +26,12 @@ RETURNS void LANGUAGE sql AS $$
     SELECT dbo.usp_ProcessSalesOrder_Refresh()
 $$;
 
--- Silos/ClientInvoice_Refresh (job 729, Client Statements/Invoices' refresh): every invoice's totals and status.
+-- Silos/ClientInvoice_Refresh (job 729, Client Statements/Invoices' Generate General Statement(s)): the General
+-- Invoicing statements (260), then every invoice's totals and status.
 CREATE FUNCTION dbo.usp_ProcessClientInvoice_Refresh()
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
+    RAISE NOTICE '% General Invoicing statement(s) made', dbo.ClientInvoice_AddGeneral();
     PERFORM dbo.usp_ProcessClientInvoice_CalcTotals(NULL);
     RAISE NOTICE '% invoice(s) recalculated', (SELECT count(*) FROM dbo.ClientInvoice);
 END $$;
