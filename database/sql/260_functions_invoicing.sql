@@ -89,19 +89,32 @@ BEGIN
         linetypename = (SELECT x.linetypename FROM dbo.debitcreditinvoicelinetype x WHERE x.debitcreditinvoicelinetypeid = d.debitcreditinvoicelinetypeid)
     WHERE $1 IS NULL OR d.clientinvoiceid = $1;
 
-    DELETE FROM dbo.clientinvoicesummaryline s WHERE $1 IS NULL OR s.clientinvoiceid = $1;
-    INSERT INTO dbo.clientinvoicesummaryline (clientinvoiceid, clientid, invoicelinetypeid, assettypeid, itemqty, itemprice,
-            totalpriceexcvat, description, clientinvoicelinestatusname, trafficlightid, invoicelineno)
-    SELECT l.clientinvoiceid, max(l.clientid), l.invoicelinetypeid, l.assettypeid, sum(coalesce(l.itemqty, 1))::int,
-           max(l.clientprice), sum(l.linepriceexcvat),
+    -- A summary line per line type and asset type, kept in place (a credit line names its related one by id).
+    WITH g AS (
+    SELECT l.clientinvoiceid, max(l.clientid) AS clientid, l.invoicelinetypeid, l.assettypeid, sum(coalesce(l.itemqty, 1))::int AS itemqty,
+           max(l.clientprice) AS itemprice, sum(l.linepriceexcvat) AS totalpriceexcvat,
            (SELECT t.invoicelinetypename FROM dbo.invoicelinetype t WHERE t.invoicelinetypeid = l.invoicelinetypeid)
-               || coalesce(' - ' || (SELECT a.assettypename FROM dbo.assettype a WHERE a.assettypeid = l.assettypeid), ''),
-           CASE WHEN bool_or(NOT coalesce(l.hasclientprice, false)) THEN 'Missing Prices' ELSE 'On Statement' END,
-           CASE WHEN bool_or(NOT coalesce(l.hasclientprice, false)) THEN 3 ELSE 1 END,
-           (row_number() OVER (PARTITION BY l.clientinvoiceid ORDER BY l.invoicelinetypeid, l.assettypeid))::text
+               || coalesce(' - ' || (SELECT a.assettypename FROM dbo.assettype a WHERE a.assettypeid = l.assettypeid), '') AS description,
+           CASE WHEN bool_or(NOT coalesce(l.hasclientprice, false)) THEN 'Missing Prices' ELSE 'On Statement' END AS statusname,
+           CASE WHEN bool_or(NOT coalesce(l.hasclientprice, false)) THEN 3 ELSE 1 END AS trafficlightid,
+           (row_number() OVER (PARTITION BY l.clientinvoiceid ORDER BY l.invoicelinetypeid, l.assettypeid))::text AS invoicelineno
     FROM dbo.clientinvoiceline l
     WHERE l.clientinvoiceid IS NOT NULL AND ($1 IS NULL OR l.clientinvoiceid = $1)
-    GROUP BY l.clientinvoiceid, l.invoicelinetypeid, l.assettypeid;
+    GROUP BY l.clientinvoiceid, l.invoicelinetypeid, l.assettypeid),
+    u AS (UPDATE dbo.clientinvoicesummaryline s SET clientid = g.clientid, itemqty = g.itemqty, itemprice = g.itemprice,
+            totalpriceexcvat = g.totalpriceexcvat, description = g.description, clientinvoicelinestatusname = g.statusname,
+            trafficlightid = g.trafficlightid, invoicelineno = g.invoicelineno
+          FROM g WHERE s.clientinvoiceid = g.clientinvoiceid AND s.invoicelinetypeid IS NOT DISTINCT FROM g.invoicelinetypeid
+            AND s.assettypeid IS NOT DISTINCT FROM g.assettypeid),
+    d AS (DELETE FROM dbo.clientinvoicesummaryline s WHERE ($1 IS NULL OR s.clientinvoiceid = $1)
+            AND NOT EXISTS (SELECT 1 FROM g WHERE s.clientinvoiceid = g.clientinvoiceid AND s.invoicelinetypeid IS NOT DISTINCT FROM g.invoicelinetypeid
+                            AND s.assettypeid IS NOT DISTINCT FROM g.assettypeid))
+    INSERT INTO dbo.clientinvoicesummaryline (clientinvoiceid, clientid, invoicelinetypeid, assettypeid, itemqty, itemprice,
+            totalpriceexcvat, description, clientinvoicelinestatusname, trafficlightid, invoicelineno)
+    SELECT g.clientinvoiceid, g.clientid, g.invoicelinetypeid, g.assettypeid, g.itemqty, g.itemprice, g.totalpriceexcvat, g.description,
+           g.statusname, g.trafficlightid, g.invoicelineno
+    FROM g WHERE NOT EXISTS (SELECT 1 FROM dbo.clientinvoicesummaryline s WHERE s.clientinvoiceid = g.clientinvoiceid
+                             AND s.invoicelinetypeid IS NOT DISTINCT FROM g.invoicelinetypeid AND s.assettypeid IS NOT DISTINCT FROM g.assettypeid);
 
     UPDATE dbo.clientinvoice c SET vatrate = v_vat,
         totalpriceexcvat = t.total, totalpricevat = round(t.total * v_vat / 100, 2),
