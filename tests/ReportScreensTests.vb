@@ -48,7 +48,8 @@ Public Class ReportScreensTests
   End Function
 
   ''' <summary>Client Summary Report: the summary counts the client's lines by outcome (one refurbished, one still in
-  ''' processing) as counts and fractions; its CSV and the asset breakdown's hold them; a client with no lines has no data.</summary>
+  ''' processing) as counts and fractions; its CSV and the asset breakdown's hold them (an asset in stock with its site and
+  ''' warehouse place); a client with no lines has no data.</summary>
   <Fact>
   Public Sub ClientSummaryCountsTheLinesByOutcomeAndExportsThem()
     Dim order = ProcessedOrder()
@@ -61,6 +62,18 @@ Public Class ReportScreensTests
     Assert.Contains("RPT-A", breakdown)
     Assert.Contains("RPT-B", breakdown)
     Assert.Null(CSVReportHelper.ExportSalesOrderLine_AssetSummary(NewOrder(_db, "Quiet client").ClientID).Information)
+
+    ' an asset in a cage of a warehouse place: the breakdown's Location is the site, its Warehouse Stock Location the place
+    Dim place = "Bay " & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Assert.True(_dal.StockLocation_StockLocation.Save(True, 8, Nothing, place, False).Success)
+    Dim cage = _dal.StockLocation_AddStockCage.Execute(LayerCount:=1, LocationID:=8, ParentStockLocationName:=place)
+    Assert.True(cage.Success, cage.ErrorMessage)
+    Dim placed = NewOrder(_db, "Placed client")
+    CheckIn(_dal, placed.SalesOrderID, "C" & cage.ReturnValue, "RPT-P")
+    Assert.True(_dal.SalesOrder_CalcTotals.Execute(placed.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
+    Dim placedRow = Csv(CSVReportHelper.ExportSalesOrderLine_AssetBreakdown(placed.ClientID)).Split({vbCrLf, vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("RPT-P"))
+    Assert.Contains("Coventry", placedRow)
+    Assert.Contains(place, placedRow)
   End Sub
 
   ''' <summary>Consignment Summary report (the order's Disposal Service Summary): its lists count the order's checked-in lines

@@ -157,8 +157,15 @@ RETURNS SETOF dbo.usp_getsalesorderline_reportlist_row LANGUAGE sql STABLE AS $$
            x.functionaltest IS NOT NULL, x.loadtest IS NOT NULL, x.packing IS NOT NULL, x.visualtest IS NOT NULL, x.cleaningcheck IS NOT NULL,
            x.cleaningcheck = 'Critical Fail', x.cleaningcheck = 'Fail', x.cleaningcheck = 'Pass', x.cleaningcheck = 'Pass After Repair',
            x.hascheckinphoto, x.criticalfailurecategoryname, x.isinstock AND NOT x.isinstorage, NULL::text, NULL::text, x.handlingunitname,
-           x.instocklocationname, x.stockcagename, x.stocklayername, x.instocklocationname
-    FROM dbo.report_lines() x
+           w.locationname, x.stockcagename, x.stocklayername, w.placename
+    FROM dbo.report_lines() x -- an asset in stock: the site (Location) and warehouse place its cage stands in (in a handling unit, the unit's place)
+    LEFT JOIN LATERAL (SELECT (SELECT o.locationname FROM dbo.location o WHERE o.locationid = coalesce(c.locationid, l.locationid)) AS locationname,
+                              CASE WHEN p.stocklocationtypeid = 7 THEN (SELECT q.stocklocationname FROM dbo.stocklocation q
+                                                                        WHERE q.stocklocationid = p.parentstocklocationid)
+                                   ELSE p.stocklocationname END AS placename
+                       FROM dbo.salesorderline l JOIN dbo.stocklocation c ON c.stocklocationid = l.stockcagestocklocationid
+                       LEFT JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
+                       WHERE l.salesorderlineid = x.salesorderlineid AND x.isinstock) w ON true
     WHERE x.consignmentclientid = $1 AND ($2 IS NULL OR x.salesorderid = $2) AND ($3 IS NULL OR x.assetmodelid = $3)
       AND ($4 IS NULL OR x.assettypeid = $4) AND ($5 IS NULL OR x.servicecontractid = $5)
       AND ($6 IS NULL OR x.actualdeliverydatetime >= $6) AND ($7 IS NULL OR x.actualdeliverydatetime < $7 + 1)
