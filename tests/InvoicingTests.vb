@@ -133,7 +133,8 @@ Public Class InvoicingTests
     Assert.Equal(0, client.Field(Of Integer?)(Silos.Client.Fields.FOREIGNASSETMODELGROUPCOUNT))
   End Sub
 
-  ''' <summary>Client Prices: a price typed at the Price At Date is saved from that date (the row's FromDate) and shown there.</summary>
+  ''' <summary>Client Prices: a price typed at the Price At Date is saved from that date (the row's FromDate) and shown there,
+  ''' with when it was saved (Last Updated).</summary>
   <Fact>
   Public Sub PriceTypedInTheClientPricesListShowsAtItsPriceDate()
     Dim dal = OpenDataLayer(_db)
@@ -147,6 +148,7 @@ Public Class InvoicingTests
     row = dal.ClientPrice_List.Get(ClientID:=order.ClientID, FromDate:=priceDate).Data.Rows(0)
     Assert.Equal(9.5D, row.Field(Of Decimal?)(Silos.ClientPrice_List.Fields.CLIENTPRICE))
     Assert.Equal(priceDate, row.Field(Of Date)(Silos.ClientPrice_List.Fields.CURRENTFROMDATE))
+    Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), row.Field(Of String)(Silos.ClientPrice_List.Fields.LASTUPDATEDTEXT))
   End Sub
 
   ''' <summary>Client Price Updates: a price the Client Prices grid saved from today with no end date is Current; one
@@ -235,6 +237,46 @@ Public Class InvoicingTests
     Assert.Equal("Closed", dal.ClientInvoiceQuery_List.Get(invoiceId).Data.Rows(0).Field(Of String)("ClientInvoiceQueryStatusName"))
   End Sub
 
+  ''' <summary>
+  ''' Generate General Statement(s) (job 729): the checked-in lines of a client's General Invoicing orders go on one new
+  ''' statement, whose Invoicing Requirement the statements list shows and filters on, with the kinds of line it holds and
+  ''' its period; the job run again makes none; a Separate order's lines wait for their own statement (Separate). The
+  ''' activity report lists a line with its order's warehouse location.
+  ''' </summary>
+  <Fact>
+  Public Sub GeneralStatementsJobPutsTheGeneralInvoicingOrdersLinesOnOneStatement()
+    Dim dal = OpenDataLayer(_db)
+    Dim general = NewOrder(_db, "General client")
+    Dim separate = CInt(Scalar(_db, "INSERT INTO dbo.SalesOrder (ConsignmentClientID, SalesOrderNo, ClientInvoiceGroupTypeID) VALUES (@p0, @p0, 3) RETURNING SalesOrderID", general.ClientID))
+    Scalar(_db, "UPDATE dbo.SalesOrder SET ClientInvoiceGroupTypeID = 1, LocationID = 8 WHERE SalesOrderID = @p0", general.SalesOrderID)
+    Dim cage = NewCage(_db)
+    CheckIn(dal, general.SalesOrderID, cage, "GEN-1", "GEN-2")
+    CheckIn(dal, separate, NewCage(_db), "SEP-1")
+    Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, general.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
+    Assert.True(dal.ClientPriceItem.Save(6D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, general.ClientID, 38, Nothing).Success)
+
+    For Each run In {1, 2}
+      Dim result = GALROREN.Common.Jobs.JobManager.Execute(Nothing, Constants.Enums.DBScheduleJobDef.ExecProcClientInvoiceRefresh, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+      Assert.True(result.Result = Constants.Enums.EventStatus.Success, result.JobErrorMessage)
+    Next
+    dal.ExpireAllCache()
+    Dim statements = Function(typeId As Integer, fromDate As Date?) dal.ClientInvoice_List.Get(ClientID:=general.ClientID, ClientInvoiceGroupTypeID:=typeId, InvoiceFromDate:=fromDate).Data.AsEnumerable().ToList()
+    Dim statement = statements(1, Date.Today).Single()
+    Assert.Equal("General Invoicing", statement.Field(Of String)("CLIENTINVOICEGROUPTYPENAME"))
+    Assert.Equal({True, False, False, False}, {"HASASSETACTIVITY", "HASMONTHLYFEE", "HASPALLETSTORAGE", "ISEMAILINVOICE"}.Select(Function(c) statement.Field(Of Boolean)(c)))
+    Dim invoiceId = statement.Field(Of Integer)("CLIENTINVOICEID")
+    Assert.Equal({"GEN-1", "GEN-2"}, dal.ClientInvoiceLine.Get(ClientInvoiceID:=invoiceId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("ASSETSERIALNO")))
+    Assert.Equal(12D, Invoice(dal, invoiceId).Field(Of Decimal)("TotalPriceExcVAT"))
+    Assert.Empty(statements(1, Date.Today.AddDays(1))) ' its period starts today
+    Assert.Empty(statements(3, Nothing))
+
+    Assert.True(dal.ClientInvoice_AddSeparate.Execute(separate, Nothing).Success)
+    dal.ExpireAllCache()
+    Assert.Equal("Separate", statements(3, Nothing).Single().Field(Of String)("CLIENTINVOICEGROUPTYPENAME"))
+    Dim activity = dal.ClientInvoiceLine_ReportList.Get(Date.Today).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("ASSETSERIALNO") = "GEN-1" AndAlso r.Field(Of String)("CONSIGNMENTCLIENTNAME") = "General client")
+    Assert.Equal("Coventry", activity.Field(Of String)("LOCATIONNAME"))
+  End Sub
+
   ''' <summary>A checked-in order of a client with a price, invoiced as Add Consignment Order Statement does; gives the invoice.</summary>
   Private Function PricedInvoice(dal As AppDBService, clientName As String, ParamArray serials() As String) As Integer
     Dim order = NewOrder(_db, clientName)
@@ -251,15 +293,16 @@ Public Class InvoicingTests
   ''' <summary>
   ''' The statement document (ClientInvoice.Custom.Report, e-mailed and opened from the statement) lists its own summary
   ''' lines, then its debit and credit lines numbered on as their tabs number them, adding up to its total; a credit
-  ''' line's Related Line offers its own summary lines.
+  ''' line's Related Line offers its own summary lines and keeps the one chosen.
   ''' </summary>
   <Fact>
   Public Sub StatementDocumentListsItsOwnLinesThenItsDebitAndCreditLines()
     Dim dal = OpenDataLayer(_db)
     Dim invoiceId = PricedInvoice(dal, "Document client", "DOC-1", "DOC-2")
     PricedInvoice(dal, "Other document client", "DOC-3")
+    Dim related = dal.ClientInvoiceSummaryLine_SimpleList.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single()
     Assert.True(dal.ClientInvoiceDebitLine.Save(Nothing, invoiceId, "Haulage", 35D, 2, Nothing).Success)
-    Assert.True(dal.ClientInvoiceCreditLine.Save(Nothing, invoiceId, "Goodwill", 20D, 1, Nothing, Nothing, Nothing).Success)
+    Assert.True(dal.ClientInvoiceCreditLine.Save(Nothing, invoiceId, "Goodwill", 20D, 1, Nothing, Nothing, related.Field(Of Integer)("CLIENTINVOICESUMMARYLINEID")).Success)
     Assert.True(dal.ClientInvoice_CalcTotals.Execute(invoiceId).Success)
 
     Dim lines = dal.ClientInvoiceSummaryLine_FullList.Get(invoiceId).Data.AsEnumerable().ToList()
@@ -269,8 +312,9 @@ Public Class InvoicingTests
     Assert.Equal(Invoice(dal, invoiceId).Field(Of Decimal)("TotalPriceExcVAT"), lines.Sum(Function(r) r.Field(Of Decimal)("TOTALPRICEEXCVAT")))
     Assert.Equal("1 Dock Road, Hull, HU1 1AA", Invoice(dal, invoiceId).Field(Of String)("FullAddress")) ' its Address: the client's main address
     Assert.Equal("2", dal.ClientInvoiceDebitLine_List.Get(invoiceId).Data.Rows(0).Field(Of String)("INVOICELINENO"))
-    Assert.Equal("3", dal.ClientInvoiceCreditLine_List.Get(invoiceId).Data.Rows(0).Field(Of String)("INVOICELINENO"))
-    Assert.Equal("1 - Asset Check In", dal.ClientInvoiceSummaryLine_SimpleList.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single().Field(Of String)("CLIENTINVOICESUMMARYLINETEXT"))
+    Dim credit = dal.ClientInvoiceCreditLine_List.Get(invoiceId).Data.Rows(0)
+    Assert.Equal({"3", "1"}, {credit.Field(Of String)("INVOICELINENO"), credit.Field(Of String)("RELATEDCLIENTINVOICESUMMARYLINENO")}) ' its related line outlives the totals run
+    Assert.Equal("1 - Asset Check In", related.Field(Of String)("CLIENTINVOICESUMMARYLINETEXT"))
     ' its activity export and the breakdown's export keep to the statement and the serial number asked for
     Assert.Equal({"DOC-1", "DOC-2"}, dal.ClientInvoiceLine_AssetActivity.Get(invoiceId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("ASSETSERIALNO")))
     Assert.Equal({"DOC-2"}, dal.ClientInvoiceLine_ExportList.Get(AssetSerialNo:="DOC-2", ClientInvoiceID:=invoiceId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("ASSETSERIALNO")))

@@ -920,22 +920,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_kgdestroyed_row" LANGUAGE sql STABLE
     ORDER BY t."clientinvoicelineid"
 $$;
 
--- Silos/ClientInvoiceLine_TonneDestroyed
-CREATE TYPE dbo."usp_getclientinvoiceline_tonnedestroyed_row" AS ("certificatenotext" text, "clientinvoiceid" integer, "clientprice" numeric, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date);
-CREATE FUNCTION dbo."usp_getclientinvoiceline_tonnedestroyed"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoiceline_tonnedestroyed_row" LANGUAGE sql STABLE AS $$
-    SELECT t."certificatenotext",
-           t."clientinvoiceid",
-           t."clientprice",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           t."linepriceexcvat",
-           t."processeddate"
-    FROM dbo."clientinvoiceline" t
-    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
-    ORDER BY t."clientinvoicelineid"
-$$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- ClientInvoiceLineType
 -- ----------------------------------------------------------------------------------------------------

@@ -406,21 +406,29 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
            t.assetserialno, t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
            t.clientid, t.clientinvoicelineid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.clientid),
            t.clientpriceid, t.clientpriceref, t.compositeenddate, t.compositestartdate, t.dispatchloadid, t.dispatchorderno,
-           t.failurecode, t.fromdate, t.hazardgroupid, (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = t.hazardgroupid),
+           coalesce(t.failurecode, (SELECT f.failurecode FROM dbo.failurecategory f
+                                    WHERE f.failurecategoryid = coalesce(a.criticalfailurecategoryid, l.criticalfailurecategoryid))), t.fromdate, t.hazardgroupid, (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = t.hazardgroupid),
            t.invoicelinetypeid, (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid),
            t.itemqty, t.noofdays, t.processeddate, t.processeddatetime, t.salesorderid, t.salesorderno, t.servicecontractid,
            (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid),
-           t.serviceitemname, t.smartmetergroupid,
+           coalesce(t.serviceitemname, t.serviceitemfullname,
+                    (SELECT i.serviceitemname FROM dbo.serviceitem i WHERE i.servicecontractid = coalesce(t.servicecontractid, a.servicecontractid, l.servicecontractid)
+                     AND i.invoicelinetypeid = t.invoicelinetypeid ORDER BY i.sortorder, i.serviceitemid LIMIT 1)), t.smartmetergroupid,
            (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = t.smartmetergroupid),
            t.todate, t.trafficlightid, t.certificateno, t.dispatchloadno, t.stocklocationname, t.isassetactivity, t.isassetstorage,
-           t.isallresortandpalletisation, t.clientinvoiceid, t.destructioncertificateid, t.stocktakeref, t.clientinvoiceid,
-           t.istransportinboundcostplusbasis, t.istransportoutboundcostplusbasis, t.invoiceref, t.hazardousbatteryconsignmentclientid,
+           coalesce(t.isallresortandpalletisation, t.invoicelinetypeid IN (30, 31, 32, 60)), -- Resort And Palletisation For ...
+           t.clientinvoiceid, t.destructioncertificateid, t.stocktakeref, t.clientinvoiceid,
+           coalesce(t.istransportinboundcostplusbasis, t.invoicelinetypeid = 54), coalesce(t.istransportoutboundcostplusbasis, t.invoicelinetypeid = 55),
+           t.invoiceref, t.hazardousbatteryconsignmentclientid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.hazardousbatteryconsignmentclientid),
            coalesce(t.clientinvoicelinestatusname, 'Missing Prices'), t.istonnedestroyed, coalesce(t.hasclientprice, false),
            NOT coalesce(t.hasclientprice, false), t.clientinvoicegroupid,
            (SELECT x.clientinvoicegroupname FROM dbo.clientinvoicegroup x WHERE x.clientinvoicegroupid = t.clientinvoicegroupid),
            t.clientprice, t.linepriceexcvat
-    FROM dbo.clientinvoiceline t
+    FROM dbo.clientinvoiceline t -- its asset and consignment line give its service step and critical failure code (as 425's ClientInvoiceLine_Detail)
+    LEFT JOIN dbo.asset a ON a.assetid = t.assetid
+    LEFT JOIN LATERAL (SELECT s.* FROM dbo.salesorderline s WHERE s.salesorderid = t.salesorderid
+                       AND (s.assetid = t.assetid OR upper(s.assetserialno) = upper(t.assetserialno)) ORDER BY s.salesorderlineid LIMIT 1) l ON true
     WHERE ($1 IS NULL OR t.assetmodelid = $1)
       AND ($2 IS NULL OR upper(t.assetserialno) = upper($2))
       AND ($3 IS NULL OR t.assettypeid = $3)
@@ -563,9 +571,9 @@ RETURNS SETOF dbo.usp_getclientprice_list_row LANGUAGE sql STABLE AS $$
            t.iscostplus, t.isnotcostplus, i.clientprice, i.clientpriceitemid, i.fromdate, coalesce($7, current_date),
            i.clientpriceitemid IS NOT NULL, i.clientpriceitemid IS NULL, i.markuppercent,
            CASE WHEN i.clientprice IS NULL THEN 3 ELSE 1 END, t.invoicepricebasisname, i.clientprice IS NOT NULL,
-           t.lastupdatedtext, t.clientpriceref
+           coalesce(i.lastupdatedtext, t.lastupdatedtext), t.clientpriceref -- Last Updated: of the price shown (419)
     FROM dbo.clientprice t
-    LEFT JOIN LATERAL (SELECT c.clientpriceitemid, c.clientprice, c.fromdate, c.markuppercent FROM dbo.clientpriceitem c
+    LEFT JOIN LATERAL (SELECT c.clientpriceitemid, c.clientprice, c.fromdate, c.markuppercent, c.lastupdatedtext FROM dbo.clientpriceitem c
         WHERE c.clientpriceid = t.clientpriceid AND c.fromdate <= coalesce($7, current_date)
           AND (c.todate IS NULL OR c.todate >= coalesce($7, current_date))
         ORDER BY c.fromdate DESC, c.clientpriceitemid DESC LIMIT 1) i ON true

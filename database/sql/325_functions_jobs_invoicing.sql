@@ -4,7 +4,9 @@
 -- Silos/ClientInvoice_List: the invoices of the filters given. FilterInvoiceStatusID is a ClientInvoiceStatus: -1 all
 -- not cancelled, -2 all not complete (sent, confirmed or cancelled); Statement Approval Warning (5) and Exceeded (6)
 -- leave out the invoices already e-mailed about it (ClientInvoiceEmail type 1 and 2, as their e-mail jobs save). The frequency
--- is the client's invoice frequency.
+-- is the client's invoice frequency. InvoiceFromDate and InvoiceToDate bound its period (From Date, To Date); nothing
+-- holds a division, cost centre or invoice file type, so DivisionID, ClientCostCentreID, (Not)InClientInvoiceFileTypeID
+-- and FilterList (their only caller sends none) select nothing here.
 CREATE TYPE dbo."usp_getclientinvoice_list_row" AS ("clientid" integer, "clientinvoicegroupid" integer, "clientinvoicegrouptypeid" integer, "clientinvoicegrouptypename" text, "clientinvoiceid" integer, "clientname" text, "fromdate" date, "invoicedate" date, "invoicefrequencyname" text, "invoicestatusname" text, "invoicetypeid" integer, "invoicetypename" text, "salesorderid" integer, "salesorderno" integer, "statementdate" date, "statementversionno" integer, "todate" date, "trafficlightid" integer, "clientinvoicegroupname" text, "invoiceref" text, "hasassetactivity" boolean, "hasassetstorage" boolean, "hascostplustransport" boolean, "hasmonthlyfee" boolean, "haspalletstorage" boolean, "accountmanageremailaddress" text, "accountmanageruserdisplayname" text, "hastonnedestroyed" boolean, "filterinvoicestatusid" integer, "totalpriceexcvat" numeric, "isemailinvoice" boolean);
 CREATE FUNCTION dbo."usp_getclientinvoice_list"("invoicedatefrom" date DEFAULT NULL, "invoicedateto" date DEFAULT NULL, "statementdatefrom" date DEFAULT NULL, "statementdateto" date DEFAULT NULL, "clientid" integer DEFAULT NULL, "clientinvoicegroupid" integer DEFAULT NULL, "clientinvoicegrouptypeid" integer DEFAULT NULL, "invoicetypeid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "invoiceref" text DEFAULT NULL, "filterinvoicestatusid" integer DEFAULT NULL, "invoicefromdate" date DEFAULT NULL, "invoicetodate" date DEFAULT NULL, "divisionid" integer DEFAULT NULL, "clientcostcentreid" integer DEFAULT NULL, "notinclientinvoicefiletypeid" integer DEFAULT NULL, "clientinvoicefiletypeid" integer DEFAULT NULL, "filterlist" text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
@@ -28,19 +30,30 @@ RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
            t."trafficlightid",
            (SELECT x."clientinvoicegroupname" FROM dbo."clientinvoicegroup" x WHERE x."clientinvoicegroupid" = t."clientinvoicegroupid"),
            t."invoiceref",
-           t."hasassetactivity",
-           t."hasassetstorage",
-           t."hascostplustransport",
-           t."hasmonthlyfee",
-           t."haspalletstorage",
-           t."accountmanageremailaddress",
-           t."accountmanageruserdisplayname",
-           t."hastonnedestroyed",
+           h.assetactivity,
+           h.assetstorage,
+           h.costplustransport,
+           h.monthlyfee,
+           h.palletstorage,
+           (SELECT u."emailaddress" FROM dbo."dbuser" u JOIN dbo."client" k ON k."accountmanageruid" = u."dbuserid" WHERE k."clientid" = t."clientid"),
+           (SELECT coalesce(u."userdisplayname", u."displayname") FROM dbo."dbuser" u JOIN dbo."client" k ON k."accountmanageruid" = u."dbuserid" WHERE k."clientid" = t."clientid"),
+           h.tonnedestroyed,
            t."filterinvoicestatusid",
            t."totalpriceexcvat",
-           t."isemailinvoice"
+           coalesce(t."isemailinvoice", false) OR EXISTS (SELECT 1 FROM dbo."contact" k WHERE k."clientid" = t."clientid" AND k."isinvoicerecipient"
+                                                          AND k."isactive" AND k."emailaddress" IS NOT NULL) -- as ClientInvoice_EmailList
     FROM dbo."clientinvoice" t
+    -- the kinds of line it holds, each of which the invoice file job exports: by the line's flags, the monthly fees and pallet
+    -- storage by their line types (45 Monthly Fees, 61 Monthly Credit, 62 Monthly Insurance Premium; 47, 50, 64, 65 Storage Per Pallet;
+    -- 54, 55 Transport Cost Plus Basis, as usp_GetClientInvoiceLine)
+    CROSS JOIN LATERAL (SELECT coalesce(bool_or(l."isassetactivity"), false) AS assetactivity, coalesce(bool_or(l."isassetstorage"), false) AS assetstorage,
+                               coalesce(bool_or(coalesce(l."istransportinboundcostplusbasis" OR l."istransportoutboundcostplusbasis", l."invoicelinetypeid" IN (54, 55))), false) AS costplustransport,
+                               coalesce(bool_or(l."invoicelinetypeid" IN (45, 61, 62)), false) AS monthlyfee,
+                               coalesce(bool_or(l."invoicelinetypeid" IN (47, 50, 64, 65)), false) AS palletstorage,
+                               coalesce(bool_or(l."istonnedestroyed"), false) AS tonnedestroyed
+                        FROM dbo."clientinvoiceline" l WHERE l."clientinvoiceid" = t."clientinvoiceid") h
     WHERE ($5 IS NULL OR t."clientid" = $5)
+      AND ($12 IS NULL OR t."fromdate" >= $12) AND ($13 IS NULL OR t."todate" <= $13)
       AND ($6 IS NULL OR t."clientinvoicegroupid" = $6)
       AND ($9 IS NULL OR t."salesorderid" = $9)
       AND ($1 IS NULL OR t."invoicedate" >= $1) AND ($2 IS NULL OR t."invoicedate" <= $2)
@@ -100,22 +113,25 @@ RETURNS SETOF dbo.usp_getcontact_statementapprovalcontactlist_row LANGUAGE sql S
     ORDER BY k.ContactID
 $$;
 
--- Silos/ClientInvoiceLine_ReportList (the Invoiceable Activity report): the invoice lines of the activity of a day.
+-- Silos/ClientInvoiceLine_ReportList (the Invoiceable Activity report): the invoice lines of the activity of a day, with
+-- what their asset's consignment line holds.
 CREATE TYPE dbo."usp_getclientinvoiceline_reportlist_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "compositeownerclientname" text, "invoicelinetypename" text, "locationname" text, "processeddatetime" timestamp, "returnreasonname" text, "trackingcode" text, "consignmentclientname" text, "thnreportmodelgroupname" text);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_reportlist"("processeddate" date DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoiceline_reportlist_row" LANGUAGE sql STABLE AS $$
     SELECT (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."assetmodelid"),
            t."assetserialno",
            (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
-           t."compositeownerclientname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = coalesce(l."compositeownerclientid", l."ownerclientid")),
            (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."locationname",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = coalesce(l."locationid", (SELECT o."locationid" FROM dbo."salesorder" o WHERE o."salesorderid" = t."salesorderid"))),
            t."processeddatetime",
-           t."returnreasonname",
-           t."trackingcode",
+           (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = l."returnreasonid"),
+           l."trackingcode",
            t."consignmentclientname",
-           t."thnreportmodelgroupname"
-    FROM dbo."clientinvoiceline" t
+           (SELECT x."modelgroupname" FROM dbo."modelgroup" x WHERE x."modelgroupid" = l."modelgroupid")
+    FROM dbo."clientinvoiceline" t -- its asset's consignment line: owner, place, return reason, tracking code and model group (SKU)
+    LEFT JOIN LATERAL (SELECT s.* FROM dbo."salesorderline" s WHERE s."salesorderid" = t."salesorderid"
+                       AND (s."assetid" = t."assetid" OR upper(s."assetserialno") = upper(t."assetserialno")) ORDER BY s."salesorderlineid" LIMIT 1) l ON true
     WHERE $1 IS NULL OR coalesce(t."processeddatetime"::date, t."processeddate") = $1
     ORDER BY t."clientinvoicelineid"
 $$;

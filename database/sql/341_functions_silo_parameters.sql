@@ -54,11 +54,13 @@ CREATE TYPE dbo."usp_getclientinvoiceline_palletstorage_row" AS ("clientinvoicei
 CREATE FUNCTION dbo."usp_getclientinvoiceline_palletstorage"("clientinvoiceid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoiceline_palletstorage_row" LANGUAGE sql STABLE AS $$
     SELECT t."clientinvoiceid",
-           t."compositestartdate",
+           coalesce(t."compositestartdate", t."fromdate"), -- the storage's start and its last place, as 425's ClientInvoiceLine_Detail
            t."fromdate",
            (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
            t."itemqty",
-           t."laststocklocationname",
+           coalesce(t."laststocklocationname", t."stocklocationname",
+                    (SELECT s."stockcagestocklocationname" FROM dbo."salesorderline" s WHERE s."salesorderid" = t."salesorderid"
+                     AND (s."assetid" = t."assetid" OR upper(s."assetserialno") = upper(t."assetserialno")) ORDER BY s."salesorderlineid" LIMIT 1)),
            t."linepriceexcvat",
            t."todate",
            t."clientprice"
