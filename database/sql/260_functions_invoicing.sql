@@ -89,19 +89,32 @@ BEGIN
         linetypename = (SELECT x.linetypename FROM dbo.debitcreditinvoicelinetype x WHERE x.debitcreditinvoicelinetypeid = d.debitcreditinvoicelinetypeid)
     WHERE $1 IS NULL OR d.clientinvoiceid = $1;
 
-    DELETE FROM dbo.clientinvoicesummaryline s WHERE $1 IS NULL OR s.clientinvoiceid = $1;
-    INSERT INTO dbo.clientinvoicesummaryline (clientinvoiceid, clientid, invoicelinetypeid, assettypeid, itemqty, itemprice,
-            totalpriceexcvat, description, clientinvoicelinestatusname, trafficlightid, invoicelineno)
-    SELECT l.clientinvoiceid, max(l.clientid), l.invoicelinetypeid, l.assettypeid, sum(coalesce(l.itemqty, 1))::int,
-           max(l.clientprice), sum(l.linepriceexcvat),
+    -- A summary line per line type and asset type, kept in place (a credit line names its related one by id).
+    WITH g AS (
+    SELECT l.clientinvoiceid, max(l.clientid) AS clientid, l.invoicelinetypeid, l.assettypeid, sum(coalesce(l.itemqty, 1))::int AS itemqty,
+           max(l.clientprice) AS itemprice, sum(l.linepriceexcvat) AS totalpriceexcvat,
            (SELECT t.invoicelinetypename FROM dbo.invoicelinetype t WHERE t.invoicelinetypeid = l.invoicelinetypeid)
-               || coalesce(' - ' || (SELECT a.assettypename FROM dbo.assettype a WHERE a.assettypeid = l.assettypeid), ''),
-           CASE WHEN bool_or(NOT coalesce(l.hasclientprice, false)) THEN 'Missing Prices' ELSE 'On Statement' END,
-           CASE WHEN bool_or(NOT coalesce(l.hasclientprice, false)) THEN 3 ELSE 1 END,
-           (row_number() OVER (PARTITION BY l.clientinvoiceid ORDER BY l.invoicelinetypeid, l.assettypeid))::text
+               || coalesce(' - ' || (SELECT a.assettypename FROM dbo.assettype a WHERE a.assettypeid = l.assettypeid), '') AS description,
+           CASE WHEN bool_or(NOT coalesce(l.hasclientprice, false)) THEN 'Missing Prices' ELSE 'On Statement' END AS statusname,
+           CASE WHEN bool_or(NOT coalesce(l.hasclientprice, false)) THEN 3 ELSE 1 END AS trafficlightid,
+           (row_number() OVER (PARTITION BY l.clientinvoiceid ORDER BY l.invoicelinetypeid, l.assettypeid))::text AS invoicelineno
     FROM dbo.clientinvoiceline l
     WHERE l.clientinvoiceid IS NOT NULL AND ($1 IS NULL OR l.clientinvoiceid = $1)
-    GROUP BY l.clientinvoiceid, l.invoicelinetypeid, l.assettypeid;
+    GROUP BY l.clientinvoiceid, l.invoicelinetypeid, l.assettypeid),
+    u AS (UPDATE dbo.clientinvoicesummaryline s SET clientid = g.clientid, itemqty = g.itemqty, itemprice = g.itemprice,
+            totalpriceexcvat = g.totalpriceexcvat, description = g.description, clientinvoicelinestatusname = g.statusname,
+            trafficlightid = g.trafficlightid, invoicelineno = g.invoicelineno
+          FROM g WHERE s.clientinvoiceid = g.clientinvoiceid AND s.invoicelinetypeid IS NOT DISTINCT FROM g.invoicelinetypeid
+            AND s.assettypeid IS NOT DISTINCT FROM g.assettypeid),
+    d AS (DELETE FROM dbo.clientinvoicesummaryline s WHERE ($1 IS NULL OR s.clientinvoiceid = $1)
+            AND NOT EXISTS (SELECT 1 FROM g WHERE s.clientinvoiceid = g.clientinvoiceid AND s.invoicelinetypeid IS NOT DISTINCT FROM g.invoicelinetypeid
+                            AND s.assettypeid IS NOT DISTINCT FROM g.assettypeid))
+    INSERT INTO dbo.clientinvoicesummaryline (clientinvoiceid, clientid, invoicelinetypeid, assettypeid, itemqty, itemprice,
+            totalpriceexcvat, description, clientinvoicelinestatusname, trafficlightid, invoicelineno)
+    SELECT g.clientinvoiceid, g.clientid, g.invoicelinetypeid, g.assettypeid, g.itemqty, g.itemprice, g.totalpriceexcvat, g.description,
+           g.statusname, g.trafficlightid, g.invoicelineno
+    FROM g WHERE NOT EXISTS (SELECT 1 FROM dbo.clientinvoicesummaryline s WHERE s.clientinvoiceid = g.clientinvoiceid
+                             AND s.invoicelinetypeid IS NOT DISTINCT FROM g.invoicelinetypeid AND s.assettypeid IS NOT DISTINCT FROM g.assettypeid);
 
     UPDATE dbo.clientinvoice c SET vatrate = v_vat,
         totalpriceexcvat = t.total, totalpricevat = round(t.total * v_vat / 100, 2),
@@ -163,7 +176,8 @@ RETURNS TABLE (kind integer, lineid integer, invoicelineno integer, invoicelinet
           WHERE d.clientinvoiceid = $1) x
 $$;
 
--- A new invoice of a client, to which the caller attaches lines.
+-- A new invoice of a client, to which the caller attaches lines; its Invoicing Requirement (Enums.ClientInvoiceGroupType)
+-- is Manual, Invoice Group, Separate (a consignment order's) or else General Invoicing.
 CREATE FUNCTION dbo.ClientInvoice_New(ClientID integer, SalesOrderID integer, ClientInvoiceGroupID integer, IsManual boolean,
         ClientPORef text)
 RETURNS integer LANGUAGE plpgsql AS $$
@@ -171,14 +185,19 @@ DECLARE
     v_id integer;
 BEGIN
     INSERT INTO dbo.clientinvoice AS c (clientid, salesorderid, salesorderno, clientinvoicegroupid, ismanual, isnotmanual,
-            isseparate, isinvoicegroup, clientporef, invoicedate, statementdate, fulladdress, lastupdatedtext)
+            isseparate, isinvoicegroup, clientinvoicegrouptypeid, clientporef, invoicedate, statementdate, fulladdress, lastupdatedtext)
     SELECT $1, $2, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = $2), $3, $4, NOT $4,
-           $2 IS NOT NULL, $3 IS NOT NULL, $5, current_date, current_date,
+           $2 IS NOT NULL, $3 IS NOT NULL, CASE WHEN $4 THEN 4 WHEN $3 IS NOT NULL THEN 2 WHEN $2 IS NOT NULL THEN 3 ELSE 1 END,
+           $5, current_date, current_date,
            dbo.Client_FullAddress($1), -- the client's main address (251)
            to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
     RETURNING c.clientinvoiceid INTO v_id;
     RETURN v_id;
 END $$;
+
+UPDATE dbo.clientinvoice c SET clientinvoicegrouptypeid = CASE WHEN c.ismanual THEN 4 WHEN c.clientinvoicegroupid IS NOT NULL THEN 2
+                                                               WHEN c.salesorderid IS NOT NULL THEN 3 ELSE 1 END
+WHERE c.clientinvoicegrouptypeid IS NULL;
 
 -- A client with no client price cannot be invoiced for activity.
 CREATE FUNCTION dbo.Client_CheckHasPrice(ClientID integer)
@@ -239,6 +258,30 @@ BEGIN
     WHERE l.clientinvoiceid IS NULL AND l.salesorderid IN (SELECT o.salesorderid FROM dbo.salesorder o WHERE o.clientinvoicegroupid = $2);
     PERFORM dbo.usp_ProcessClientInvoiceLine_ClientPriceRefresh(v_id);
     ClientInvoiceCount := 1;
+END $$;
+
+-- The General Invoicing statements: for each client with a client price, one of the activity lines not on an invoice yet
+-- of its consignment orders invoiced by General Invoicing.
+CREATE FUNCTION dbo.ClientInvoice_AddGeneral()
+RETURNS integer LANGUAGE plpgsql AS $$
+DECLARE
+    v_clientid integer;
+    v_id integer;
+    n integer := 0;
+BEGIN
+    PERFORM dbo.ClientInvoiceLine_AddAssetActivity(NULL);
+    FOR v_clientid IN SELECT DISTINCT l.clientid FROM dbo.clientinvoiceline l JOIN dbo.salesorder o ON o.salesorderid = l.salesorderid
+                      WHERE l.clientinvoiceid IS NULL AND o.clientinvoicegrouptypeid = 1
+                        AND EXISTS (SELECT 1 FROM dbo.clientprice p JOIN dbo.clientpriceitem i ON i.clientpriceid = p.clientpriceid
+                                    WHERE p.clientid = l.clientid) LOOP
+        v_id := dbo.ClientInvoice_New(v_clientid, NULL, NULL, false, NULL);
+        UPDATE dbo.clientinvoiceline l SET clientinvoiceid = v_id, hasclientinvoiceid = v_id, invoiceref = 'INV' || lpad(v_id::text, 6, '0')
+        WHERE l.clientinvoiceid IS NULL AND l.clientid = v_clientid
+          AND l.salesorderid IN (SELECT o.salesorderid FROM dbo.salesorder o WHERE o.clientinvoicegrouptypeid = 1);
+        PERFORM dbo.usp_ProcessClientInvoiceLine_ClientPriceRefresh(v_id);
+        n := n + 1;
+    END LOOP;
+    RETURN n;
 END $$;
 
 -- A manual invoice: no activity lines, its debit and credit lines are added on it.
@@ -363,21 +406,29 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
            t.assetserialno, t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
            t.clientid, t.clientinvoicelineid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.clientid),
            t.clientpriceid, t.clientpriceref, t.compositeenddate, t.compositestartdate, t.dispatchloadid, t.dispatchorderno,
-           t.failurecode, t.fromdate, t.hazardgroupid, (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = t.hazardgroupid),
+           coalesce(t.failurecode, (SELECT f.failurecode FROM dbo.failurecategory f
+                                    WHERE f.failurecategoryid = coalesce(a.criticalfailurecategoryid, l.criticalfailurecategoryid))), t.fromdate, t.hazardgroupid, (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = t.hazardgroupid),
            t.invoicelinetypeid, (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid),
            t.itemqty, t.noofdays, t.processeddate, t.processeddatetime, t.salesorderid, t.salesorderno, t.servicecontractid,
            (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid),
-           t.serviceitemname, t.smartmetergroupid,
+           coalesce(t.serviceitemname, t.serviceitemfullname,
+                    (SELECT i.serviceitemname FROM dbo.serviceitem i WHERE i.servicecontractid = coalesce(t.servicecontractid, a.servicecontractid, l.servicecontractid)
+                     AND i.invoicelinetypeid = t.invoicelinetypeid ORDER BY i.sortorder, i.serviceitemid LIMIT 1)), t.smartmetergroupid,
            (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = t.smartmetergroupid),
            t.todate, t.trafficlightid, t.certificateno, t.dispatchloadno, t.stocklocationname, t.isassetactivity, t.isassetstorage,
-           t.isallresortandpalletisation, t.clientinvoiceid, t.destructioncertificateid, t.stocktakeref, t.clientinvoiceid,
-           t.istransportinboundcostplusbasis, t.istransportoutboundcostplusbasis, t.invoiceref, t.hazardousbatteryconsignmentclientid,
+           coalesce(t.isallresortandpalletisation, t.invoicelinetypeid IN (30, 31, 32, 60)), -- Resort And Palletisation For ...
+           t.clientinvoiceid, t.destructioncertificateid, t.stocktakeref, t.clientinvoiceid,
+           coalesce(t.istransportinboundcostplusbasis, t.invoicelinetypeid = 54), coalesce(t.istransportoutboundcostplusbasis, t.invoicelinetypeid = 55),
+           t.invoiceref, t.hazardousbatteryconsignmentclientid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.hazardousbatteryconsignmentclientid),
            coalesce(t.clientinvoicelinestatusname, 'Missing Prices'), t.istonnedestroyed, coalesce(t.hasclientprice, false),
            NOT coalesce(t.hasclientprice, false), t.clientinvoicegroupid,
            (SELECT x.clientinvoicegroupname FROM dbo.clientinvoicegroup x WHERE x.clientinvoicegroupid = t.clientinvoicegroupid),
            t.clientprice, t.linepriceexcvat
-    FROM dbo.clientinvoiceline t
+    FROM dbo.clientinvoiceline t -- its asset and consignment line give its service step and critical failure code (as 425's ClientInvoiceLine_Detail)
+    LEFT JOIN dbo.asset a ON a.assetid = t.assetid
+    LEFT JOIN LATERAL (SELECT s.* FROM dbo.salesorderline s WHERE s.salesorderid = t.salesorderid
+                       AND (s.assetid = t.assetid OR upper(s.assetserialno) = upper(t.assetserialno)) ORDER BY s.salesorderlineid LIMIT 1) l ON true
     WHERE ($1 IS NULL OR t.assetmodelid = $1)
       AND ($2 IS NULL OR upper(t.assetserialno) = upper($2))
       AND ($3 IS NULL OR t.assettypeid = $3)
@@ -520,9 +571,9 @@ RETURNS SETOF dbo.usp_getclientprice_list_row LANGUAGE sql STABLE AS $$
            t.iscostplus, t.isnotcostplus, i.clientprice, i.clientpriceitemid, i.fromdate, coalesce($7, current_date),
            i.clientpriceitemid IS NOT NULL, i.clientpriceitemid IS NULL, i.markuppercent,
            CASE WHEN i.clientprice IS NULL THEN 3 ELSE 1 END, t.invoicepricebasisname, i.clientprice IS NOT NULL,
-           t.lastupdatedtext, t.clientpriceref
+           coalesce(i.lastupdatedtext, t.lastupdatedtext), t.clientpriceref -- Last Updated: of the price shown (419)
     FROM dbo.clientprice t
-    LEFT JOIN LATERAL (SELECT c.clientpriceitemid, c.clientprice, c.fromdate, c.markuppercent FROM dbo.clientpriceitem c
+    LEFT JOIN LATERAL (SELECT c.clientpriceitemid, c.clientprice, c.fromdate, c.markuppercent, c.lastupdatedtext FROM dbo.clientpriceitem c
         WHERE c.clientpriceid = t.clientpriceid AND c.fromdate <= coalesce($7, current_date)
           AND (c.todate IS NULL OR c.todate >= coalesce($7, current_date))
         ORDER BY c.fromdate DESC, c.clientpriceitemid DESC LIMIT 1) i ON true
