@@ -21,13 +21,15 @@ Partial Public Class CacheItem : Inherits Framework.CacheItem
   End Property
 
   ''' <summary>
-  ''' A new copy of SQLParameters on each call, so changing one list leaves the other untouched.
+  ''' A new copy of SQLParameters with IsActive on each call, so changing one list leaves the other
+  ''' untouched; IsActive is applied by ApplyLinq.
   ''' </summary>
   ReadOnly Property LinqParameters As List(Of SqlParameter)
     Get
 
       Dim output As New List(Of SqlParameter)
       output.AddRange(SQLParameters)
+      output.Add(ParameterHelper.CreateParameter("IsActive", SqlDbType.Bit, ParameterDirection.Input, IsActive))
 
       Return output
 
