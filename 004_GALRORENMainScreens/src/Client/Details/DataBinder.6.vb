@@ -105,7 +105,7 @@ Namespace Client.Details
 				'
 				TAB_MODELGROUPITEM_REPATASSET_FILTER_DATA.ModelGroupID_CACHEITEM = APSV.DataLayer.ModelGroup.Get(,,
 					f.ModelGroupItem_RepatAsset_AssetTypeIDFilterComboBox.SelectedValue,
-					f.ClientID
+					f.ClientID, False, False, True, False
 				 )
 				If Not TAB_MODELGROUPITEM_REPATASSET_FILTER_DATA.ModelGroupID_CACHEITEM.Success Then
 					Throw New ScreenDataException(TAB_MODELGROUPITEM_REPATASSET_FILTER_DATA.ModelGroupID_CACHEITEM)
