@@ -250,7 +250,8 @@ BEGIN
                (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = g.salesorderid), 1, true, false, 2,
                (SELECT t.ewccode FROM dbo.assettype t WHERE t.assettypeid = g.assettypeid),
                dbo.Client_FullAddress(g.consignmentclientid),
-               (SELECT c2.keycontactphone FROM dbo.client c2 WHERE c2.clientid = g.consignmentclientid)
+               (SELECT coalesce(k.officephone, k.mobilephone) FROM dbo.contact k WHERE k.clientid = g.consignmentclientid
+                AND k.iskeycontact ORDER BY k.contactid LIMIT 1)
         RETURNING c.destructioncertificateid INTO v_certid;
         UPDATE dbo.destructioncertificate c SET certificateno = v_certid, certificatenotext = 'DC' || lpad(v_certid::text, 6, '0'),
             certificatefilenameprefix = 'DC' || lpad(v_certid::text, 6, '0')

@@ -150,9 +150,10 @@ UPDATE dbo.salesordertype SET isuseroption = true, isincoming = salesordertypeid
     isrepatriationtransfer = salesordertypeid = 4;
 UPDATE dbo.clientinvoicegrouptype SET isuseroption = clientinvoicegrouptypeid IN (1, 2, 3), isinvoicegroup = clientinvoicegrouptypeid = 2;
 
--- Client.Details (Silos/Client): its main address and key contact from their own rows (Address.Editor, Contact.Editor),
--- HasServiceContract as the simple list computes it, its foreign and repat model group counts from its model groups, the rest
--- as the generated one.
+-- Client.Details (Silos/Client): its main address and key contact (name, e-mail, office else mobile phone) from their own
+-- rows (Address.Editor, Contact.Editor), HasServiceContract as the simple list computes it, its foreign and repat model group
+-- counts from its model groups, IsNotOwner and IsNotOwnerOrInstaller from its client types, IsUnknown for the client named
+-- 'Unknown' (as the owner list), the rest as the generated one.
 CREATE TYPE dbo."usp_getclient_row" AS ("clientid" integer, "clientname" text, "contactcount" integer, "isactive" boolean, "keycontactemail" text, "keycontactname" text, "keycontactphone" text, "mainaddressid" integer, "town" text, "address1" text, "address2" text, "address3" text, "county" text, "postcode" text, "clientref" text, "clientassetmodelcount" integer, "isforeignassetcheckinphotoreq" boolean, "clienttext" text, "clientassettypecount" integer, "hasclientassetimport_torvino" boolean, "hasnoclientassetimport_torvino" boolean, "istorvino" boolean, "clientbadgelabelcount" integer, "foreignassetmodelgroupcount" integer, "clientinvoicelinetypecount" integer, "accountmanageruid" integer, "creditdays" integer, "invoicefootertext" text, "invoicefrequencyid" integer, "statementapprovalfinallimitdays" integer, "statementapprovalwarningdays" integer, "clientinvoicegroupcount" integer, "isinvoicebyinvoicetype" boolean, "hasactiveconfirmedservicecontract" boolean, "isnotowner" boolean, "repatassetmodelgroupcount" integer, "ismixedrepatstockcage" boolean, "hasservicecontract" boolean, "ismanufacturer" boolean, "isunknown" boolean, "isnotownerorinstaller" boolean, "trackingcodeprefix" text, "isporefreq" boolean, "defaultclientinvoicegrouptypeid" integer);
 CREATE FUNCTION dbo."usp_getclient"("clientid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
@@ -162,7 +163,7 @@ RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
            t."isactive",
            (SELECT k.emailaddress FROM dbo.contact k WHERE k.clientid = t.clientid AND k.iskeycontact ORDER BY k.contactid LIMIT 1),
            (SELECT concat_ws(' ', k.firstname, k.lastname) FROM dbo.contact k WHERE k.clientid = t.clientid AND k.iskeycontact ORDER BY k.contactid LIMIT 1),
-           t."keycontactphone",
+           (SELECT coalesce(k.officephone, k.mobilephone) FROM dbo.contact k WHERE k.clientid = t.clientid AND k.iskeycontact ORDER BY k.contactid LIMIT 1),
            t."mainaddressid",
            (SELECT a.town FROM dbo.address a WHERE a.addressid = t.mainaddressid),
            (SELECT a.address1 FROM dbo.address a WHERE a.addressid = t.mainaddressid),
@@ -190,13 +191,13 @@ RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
            (SELECT count(*)::int FROM dbo."clientinvoicegroup" x WHERE x."clientid" = t."clientid"),
            t."isinvoicebyinvoicetype",
            t."hasactiveconfirmedservicecontract",
-           t."isnotowner",
+           NOT t."isowner",
            (SELECT count(*)::int FROM dbo."modelgroup" x WHERE x."clientid" = t."clientid" AND x."isrepatassetmodelgroup"),
            t."ismixedrepatstockcage",
            EXISTS (SELECT 1 FROM dbo.servicecontract c WHERE c.clientid = t.clientid AND c.isactive),
            t."ismanufacturer",
-           t."isunknown",
-           t."isnotownerorinstaller",
+           upper(btrim(t."clientname")) = 'UNKNOWN',
+           NOT (t."isowner" OR t."isinstaller"),
            t."trackingcodeprefix",
            t."isporefreq",
            t."defaultclientinvoicegrouptypeid"
@@ -206,7 +207,8 @@ RETURNS SETOF dbo."usp_getclient_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/Contact_List (Client Details' Contacts grid): a contact saved with no name of its own is named by its first and
--- last name; its short address is its address's first line, town and postcode.
+-- last name; its short address is its address's first line, town and postcode; its short notes the first 50 characters of its
+-- notes.
 CREATE TYPE dbo."usp_getcontact_list_row" AS ("addressid" integer, "clientid" integer, "contactid" integer, "department" text, "emailaddress" text, "faxno" text, "firstname" text, "isactive" boolean, "iskeycontact" boolean, "lastname" text, "mobilephone" text, "notes" text, "officephone" text, "position" text, "shortaddress" text, "titleid" integer, "contactname" text, "shortnotes" text, "isweee" boolean, "isrepatassetallownerrecipient" boolean, "isconsignmentsummaryrecipient" boolean, "isforeignassetrecipient" boolean, "isrepatassetsuggestedownerrecipient" boolean, "isinvoicerecipient" boolean, "isstatementapprovalrecipient" boolean);
 CREATE FUNCTION dbo."usp_getcontact_list"("clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL)
 RETURNS SETOF dbo."usp_getcontact_list_row" LANGUAGE sql STABLE AS $$
@@ -228,7 +230,7 @@ RETURNS SETOF dbo."usp_getcontact_list_row" LANGUAGE sql STABLE AS $$
             FROM dbo.address a WHERE a.addressid = t."addressid"),
            t."titleid",
            coalesce(t."contactname", nullif(concat_ws(' ', t."firstname", t."lastname"), '')),
-           t."shortnotes",
+           left(t."notes", 50),
            t."isweee",
            t."isrepatassetallownerrecipient",
            t."isconsignmentsummaryrecipient",
