@@ -1510,16 +1510,6 @@ $$;
 
 -- Silos/DBUserRole_SimpleList
 CREATE TYPE dbo."usp_getdbuserrole_simplelist_row" AS ("isautocollapsefilterpanel" boolean, "isautocollapseleftmenu" boolean, "iswindowsuser" boolean, "userroleid" integer);
-CREATE FUNCTION dbo."usp_getdbuserrole_simplelist"("userroleid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getdbuserrole_simplelist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."isautocollapsefilterpanel",
-           t."isautocollapseleftmenu",
-           t."iswindowsuser",
-           t."userroleid"
-    FROM dbo."dbuserrole" t
-    WHERE ($1 IS NULL OR t."userroleid" = $1)
-    ORDER BY t."userroleid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- DatabaseBackup
@@ -3094,14 +3084,6 @@ END $$;
 
 -- Silos/ServiceType_All
 CREATE TYPE dbo."usp_getservicetype_all_row" AS ("servicetypefullname" text, "servicetypeid" integer, "servicetypename" text);
-CREATE FUNCTION dbo."usp_getservicetype_all"()
-RETURNS SETOF dbo."usp_getservicetype_all_row" LANGUAGE sql STABLE AS $$
-    SELECT t."servicetypefullname",
-           t."servicetypeid",
-           t."servicetypename"
-    FROM dbo."servicetype" t
-    ORDER BY t."servicetypeid"
-$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- StockLocationType

@@ -81,7 +81,7 @@ RETURNS SETOF dbo."usp_getclientinvoicequeryfile_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."clientinvoicequeryfileid"
 $$;
 
--- Silos/FailureCategory
+-- Silos/FailureCategory: a Cleaning Check category is one of the Cleaning Check step type (as usp_GetServiceItemType, 427).
 CREATE TYPE dbo."usp_getfailurecategory_row" AS ("failurecategorydesc" text, "failurecategoryid" integer, "failurecategoryname" text, "failurecode" text, "isactive" boolean, "serviceitemtypeid" integer, "iscleaningcheck" boolean, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean);
 CREATE FUNCTION dbo."usp_getfailurecategory"("failurecategoryid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getfailurecategory_row" LANGUAGE sql STABLE AS $$
@@ -91,7 +91,8 @@ RETURNS SETOF dbo."usp_getfailurecategory_row" LANGUAGE sql STABLE AS $$
            t."failurecode",
            t."isactive",
            t."serviceitemtypeid",
-           t."iscleaningcheck",
+           coalesce((SELECT y."iscleaningcheck" OR y."serviceitemtypename" = 'Cleaning Check' FROM dbo."serviceitemtype" y
+                     WHERE y."serviceitemtypeid" = t."serviceitemtypeid"), false),
            t."isinvoiceasmajorrepair",
            t."isinvoiceaspaintrepairboss",
            t."isinvoiceaspaintrepaircannister"

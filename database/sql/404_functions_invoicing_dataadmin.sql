@@ -90,15 +90,18 @@ RETURNS SETOF dbo."usp_getclientasset_summarylist_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/ServiceItemFailureCategory (Service Step Failure Category): a step's failure category with its step's name, type
--- and contract, as the step has them.
+-- and contract and whether an asset's step of it was processed, as the step has them (usp_GetServiceItem, 341), and the
+-- invoicing flags of its failure category (as the contract's list, 427).
 CREATE TYPE dbo."usp_getserviceitemfailurecategory_row" AS ("failurecategoryid" integer, "failuretypeid" integer, "isrepairable" boolean, "iswarranty" boolean, "serviceitemfailurecategoryid" integer, "serviceitemid" integer, "warrantyyear" integer, "serviceitemtypeid" integer, "serviceitemfullname" text, "hasprocessedassetserviceitem" boolean, "isactive" boolean, "servicecontractid" integer, "isinvoiceasmajorrepair" boolean, "isinvoiceaspaintrepairboss" boolean, "isinvoiceaspaintrepaircannister" boolean, "isphotoreqonnonrepairablefailure" boolean);
 CREATE FUNCTION dbo.usp_GetServiceItemFailureCategory(ServiceItemFailureCategoryID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getserviceitemfailurecategory_row" LANGUAGE sql STABLE AS $$
     SELECT t.failurecategoryid, t.failuretypeid, t.isrepairable, t.iswarranty, t.serviceitemfailurecategoryid, t.serviceitemid,
            t.warrantyyear, coalesce(i.serviceitemtypeid, t.serviceitemtypeid), coalesce(i.serviceitemname, t.serviceitemfullname),
-           t.hasprocessedassetserviceitem, t.isactive, coalesce(i.servicecontractid, t.servicecontractid), t.isinvoiceasmajorrepair,
-           t.isinvoiceaspaintrepairboss, t.isinvoiceaspaintrepaircannister, t.isphotoreqonnonrepairablefailure
+           EXISTS (SELECT 1 FROM dbo.assetserviceitem s WHERE s.serviceitemid = t.serviceitemid AND s.processeddatetime IS NOT NULL),
+           t.isactive, coalesce(i.servicecontractid, t.servicecontractid), coalesce(f.isinvoiceasmajorrepair, false),
+           coalesce(f.isinvoiceaspaintrepairboss, false), coalesce(f.isinvoiceaspaintrepaircannister, false), t.isphotoreqonnonrepairablefailure
     FROM dbo.serviceitemfailurecategory t LEFT JOIN dbo.serviceitem i ON i.serviceitemid = t.serviceitemid
+    LEFT JOIN dbo.failurecategory f ON f.failurecategoryid = t.failurecategoryid
     WHERE ($1 IS NULL OR t.serviceitemfailurecategoryid = $1)
     ORDER BY t.serviceitemfailurecategoryid
 $$;

@@ -104,8 +104,8 @@ $$;
 -- Service contracts
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/ServiceContract_List: the search text finds a contract by its name, reference or client; each contract counts
--- its active items (serial numbers imported to it).
+-- Silos/ServiceContract_List: the search text finds a contract by its name, reference (as usp_GetServiceContract, 406) or
+-- client; each contract counts its active items (serial numbers imported to it).
 CREATE TYPE dbo."usp_getservicecontract_list_row" AS ("assettypeid" integer, "assettypename" text, "clientid" integer, "isactive" boolean, "servicecontractid" integer, "servicecontractname" text, "servicetypeid" integer, "servicetypename" text, "clientname" text, "trafficlightid" integer, "serviceitemcount" integer, "servicecontractstatusname" text, "isdefault" boolean, "servicecontractref" text, "storeafterdays" integer, "servicecontractassignmentcount" integer, "servicecontractitemactivecount" integer);
 CREATE FUNCTION dbo."usp_getservicecontract_list"("assettypeid" integer DEFAULT NULL, "clientid" integer DEFAULT NULL, "isactive" boolean DEFAULT NULL, "servicetypeid" integer DEFAULT NULL, "isdefault" boolean DEFAULT NULL, "dbsearchtext" text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getservicecontract_list_row" LANGUAGE sql STABLE AS $$
@@ -115,7 +115,7 @@ RETURNS SETOF dbo."usp_getservicecontract_list_row" LANGUAGE sql STABLE AS $$
            (SELECT x."servicetypename" FROM dbo."servicetype" x WHERE x."servicetypeid" = t."servicetypeid"),
            c."clientname", t."trafficlightid",
            (SELECT count(*)::int FROM dbo."serviceitem" x WHERE x."servicecontractid" = t."servicecontractid"),
-           t."servicecontractstatusname", t."isdefault", t."servicecontractref", t."storeafterdays",
+           t."servicecontractstatusname", t."isdefault", coalesce(t."servicecontractref", 'SC' || to_char(t."servicecontractid", 'FM9999999000')), t."storeafterdays",
            (SELECT count(*)::int FROM dbo."servicecontractassignment" x WHERE x."servicecontractid" = t."servicecontractid"),
            (SELECT count(*)::int FROM dbo."servicecontractitem" x WHERE x."servicecontractid" = t."servicecontractid" AND x."isactive")
     FROM dbo."servicecontract" t
@@ -125,7 +125,7 @@ RETURNS SETOF dbo."usp_getservicecontract_list_row" LANGUAGE sql STABLE AS $$
       AND (NOT coalesce($3, false) OR t."isactive")
       AND ($4 IS NULL OR t."servicetypeid" = $4)
       AND (NOT coalesce($5, false) OR t."isdefault")
-      AND (coalesce(trim($6), '') = '' OR concat_ws(' ', t."servicecontractname", t."servicecontractref", c."clientname") ILIKE '%' || trim($6) || '%')
+      AND (coalesce(trim($6), '') = '' OR concat_ws(' ', t."servicecontractname", coalesce(t."servicecontractref", 'SC' || to_char(t."servicecontractid", 'FM9999999000')), c."clientname") ILIKE '%' || trim($6) || '%')
     ORDER BY t."servicecontractid"
 $$;
 
