@@ -465,7 +465,8 @@ Public Class OrdersTests
     Assert.Equal({CStr(Scalar(_db, "SELECT SalesOrderNo FROM dbo.SalesOrder WHERE SalesOrderID = @p0", b)), cage, cage & " - L1"}, {pending.Field(Of String)("PendingTransferSalesOrderNo"), pending.Field(Of String)("StockCageStockLocationName"), pending.Field(Of String)("StockLayerStockLocationFullName")})
   End Sub
 
-  ''' <summary>Client.Details shows the client's main address (Address.Editor) and its key contact (Contact.Editor).</summary>
+  ''' <summary>Client.Details shows the client's main address (Address.Editor) and its key contact (Contact.Editor) with the
+  ''' contact's office phone; it is not an owner (nor an owner or installer) until its Owner type is ticked.</summary>
   <Fact>
   Public Sub ClientShowsItsMainAddressAndKeyContact()
     Dim dal = OpenDataLayer(_db)
@@ -473,44 +474,53 @@ Public Class OrdersTests
     Dim address = dal.Address.Save("2 Low Road", Nothing, Nothing, Nothing, Nothing, "LS2 2BB", "Leeds")
     Assert.True(address.Success, address.ErrorMessage)
     Scalar(_db, "UPDATE dbo.Client SET MainAddressID = @p0 WHERE ClientID = @p1", CInt(address.ReturnValue), clientId)
-    Scalar(_db, "INSERT INTO dbo.Contact (ClientID, FirstName, LastName, EmailAddress, IsKeyContact) VALUES (@p0, 'Kay', 'Contact', 'kay@client.test', true)", clientId)
+    Scalar(_db, "INSERT INTO dbo.Contact (ClientID, FirstName, LastName, EmailAddress, IsKeyContact, OfficePhone, MobilePhone) VALUES (@p0, 'Kay', 'Contact', 'kay@client.test', true, '0113 496 0000', '07700 900000')", clientId)
+    dal.ExpireAllCache()
+    Dim owner = Function(flag As String) dal.Client.Get(clientId).Data.Rows(0).Field(Of Boolean)(flag)
+    Assert.True(owner("IsNotOwner") AndAlso owner("IsNotOwnerOrInstaller"))
+    Assert.True(dal.ClientTypeItem_IsSelected.Execute(clientId, 1, True).Success)
     dal.ExpireAllCache()
 
     Dim shown = dal.Client.Get(clientId).Data.Rows(0)
     Assert.Equal("2 Low Road", shown.Field(Of String)("Address1"))
     Assert.Equal("Leeds", shown.Field(Of String)("Town"))
     Assert.Equal("Kay Contact", shown.Field(Of String)("KeyContactName"))
+    Assert.Equal("0113 496 0000", shown.Field(Of String)("KeyContactPhone"))
+    Assert.False(owner("IsNotOwner") OrElse owner("IsNotOwnerOrInstaller") OrElse owner("IsUnknown"))
   End Sub
 
-  ''' <summary>Client Details' Repat and Foreign Model Groups grids take a row's Asset Type (their row check needs one) from
-  ''' the choices the screen gives the column.</summary>
+  ''' <summary>Client Details' Repat and Foreign Model Groups, Assets per Layer and Accepted Badge/Labels grids take a row's
+  ''' Asset Type, or Badge / Label Client (their row checks need one), from the choices the screen gives the column.</summary>
   <Fact>
   Public Sub ModelGroupGridsOfferTheAssetTypes()
     RalnoRo.WinForms.Settings.WFSV.CurrentUser = New RalnoRo.WinForms.Security.DBUser With {.DisplayName = "Test", .UserRole = "Admin",
       .SecurityContext = New RalnoRo.WinForms.Security.SecurityContext(OpenDataLayer(_db).DBUserPermission.Get(DatabaseFixture.User).Data)}
     Try
       Dim fields As New GALROREN.Main.Screens.Client.Details.Fields(New GALROREN.Main.Screens.Client.Details.Configuration())
-      For Each grid In {fields.ModelGroup_RepatAssetGrid, fields.ModelGroup_ForeignAssetGrid, fields.ModelGroupItem_RepatAssetGrid, fields.ModelGroupItem_ForeignAssetGrid}
+      For Each grid In {fields.ModelGroup_RepatAssetGrid, fields.ModelGroup_ForeignAssetGrid, fields.ModelGroupItem_RepatAssetGrid, fields.ModelGroupItem_ForeignAssetGrid,
+                        fields.ClientAssetModelGrid, fields.ClientBadgeLabelGrid}
+        Dim key = If(grid Is fields.ClientBadgeLabelGrid, "BADGELABELCLIENTID", "ASSETTYPEID")
         Using form As New System.Windows.Forms.Form
           form.Controls.Add(grid)
           form.Show()
           grid.Initialise()
           Dim types As New DataTable
-          types.Columns.Add("ASSETTYPEID", GetType(Integer))
+          types.Columns.Add(key, GetType(Integer))
           types.Columns.Add("ASSETTYPENAME", GetType(String))
           types.Rows.Add(1, "Gas Meter")
           types.Rows.Add(2, "Gas Regulator")
-          grid.SetComboData("ASSETTYPEID", types)
+          grid.SetComboData(key, types)
           Dim groups As New DataTable
-          groups.Columns.Add("ASSETTYPEID", GetType(Integer))
+          groups.Columns.Add(key, GetType(Integer))
           groups.Columns.Add("MODELGROUPNAME", GetType(String))
           groups.Rows.Add(2, "Group")
           grid.RefreshGrid(groups)
-          Dim cell = grid.Controls.OfType(Of Telerik.WinControls.UI.RadGridView)().Single().GridControl.Rows(0).Cells("ASSETTYPEID")
+          Dim cell = grid.Controls.OfType(Of Telerik.WinControls.UI.RadGridView)().Single().GridControl.Rows(0).Cells(key)
           Assert.True(cell.OwningColumn.Visible AndAlso Not cell.ReadOnly)
-          Assert.Equal("Asset Type", cell.OwningColumn.HeaderText)
+          Assert.Equal(If(grid Is fields.ClientBadgeLabelGrid, "Badge / Label Client", "Asset Type"), cell.OwningColumn.HeaderText)
           Assert.Equal("Gas Regulator", cell.FormattedValue)
           If grid.Name.StartsWith("ModelGroupItem") Then Assert.True({"MODELGROUPID", "ASSETMODELID"}.All(Function(c) cell.DataGridView.Columns(c).Visible AndAlso Not cell.DataGridView.Columns(c).ReadOnly))
+          If grid Is fields.ClientAssetModelGrid Then Assert.Equal("Asset Model", cell.DataGridView.Columns("ASSETMODELID").HeaderText)
         End Using
       Next
     Finally

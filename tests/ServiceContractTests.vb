@@ -67,7 +67,8 @@ Public Class ServiceContractTests
   End Sub
 
   ''' <summary>Steps moved (^/V) and saved, then one deleted: the contract's steps are numbered again in their new order and
-  ''' listed in it, and the asset's steps not yet processed follow; a processed step stays.</summary>
+  ''' listed in it, and the asset's steps not yet processed follow; a processed step stays. The contract and a failure
+  ''' category of the processed step say an asset's step was processed; the category takes its invoicing flags.</summary>
   <Fact>
   Public Sub MovedStepsKeepTheirOrderAndTheAssetsStepsFollow()
     Dim clientId = NewClient(_db, "Sort steps")
@@ -85,6 +86,35 @@ Public Class ServiceContractTests
 
     Assert.Equal({"1 A", "2 D", "3 C"}, StepNames(contract))
     Assert.Equal("A,D,C", AssetStepNames(lineId))
+    Dim paint = _dal.FailureCategory.Save(Nothing, Nothing, "Paint " & contract, "PNT" & contract, True, 1, False, True, False)
+    Dim onA = _dal.ServiceItemFailureCategory.Save(CInt(paint.ReturnValue), 1, True, False, Nothing, ids(0), Nothing, True, False)
+    Assert.True(onA.Success, onA.ErrorMessage)
+    _dal.ExpireAllCache()
+    Dim category = _dal.ServiceItemFailureCategory.Get(CInt(onA.ReturnValue)).Data.Rows(0)
+    Assert.True(category.Field(Of Boolean)("HASPROCESSEDASSETSERVICEITEM") AndAlso category.Field(Of Boolean)("ISINVOICEASPAINTREPAIRBOSS"))
+    Dim shown = _dal.ServiceContract.Get(contract).Data.Rows(0)
+    Assert.True(shown.Field(Of Boolean)("HASSALESORDERLINE") AndAlso shown.Field(Of Boolean)("HASPROCESSEDASSETSERVICEITEM"))
+  End Sub
+
+  ''' <summary>A contract's reference is SC and its number, found by the list's search; it is a gas regulator one by its
+  ''' asset type; once validated, its quarantine item import counts its valid and invalid rows.</summary>
+  <Fact>
+  Public Sub AContractsRefFlagsAndImportCountsFollowItsRows()
+    Dim clientId = NewClient(_db, "Contract flags")
+    Dim contract = NewContract(clientId, "Flags")
+    Dim regulator = _dal.ServiceContract.Save(2, clientId, True, Nothing, Nothing, "Regulator", 3, False, Nothing, True)
+    RunSql(_db, "INSERT INTO dbo.ServiceContractItemImport (""ServiceContractID"", ""RowNo"", ""AssetSerialNo"") VALUES (@p0, 1, 'IMP' || @p0), (@p0, 2, ' ')", contract)
+    Assert.True(_dal.ServiceContractItemImport_Validate.Execute(contract).Success)
+    _dal.ExpireAllCache()
+
+    Dim shown = _dal.ServiceContract.Get(contract).Data.Rows(0)
+    Dim ref = shown.Field(Of String)("SERVICECONTRACTREF")
+    Assert.Equal("SC" & contract.ToString("000"), ref)
+    Assert.Equal({contract}, _dal.ServiceContract_List.Get(ClientID:=clientId, DBSearchText:=ref).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("SERVICECONTRACTID")))
+    Assert.Equal({1, 1}, {shown.Field(Of Integer)("SERVICECONTRACTITEMIMPORT_VALIDCOUNT"), shown.Field(Of Integer)("SERVICECONTRACTITEMIMPORT_INVALIDCOUNT")})
+    Assert.True(shown.Field(Of Boolean)("HASSERVICECONTRACTITEMIMPORT") AndAlso shown.Field(Of Boolean)("HASINVALIDIMPORT"))
+    Assert.False(shown.Field(Of Boolean)("HASSERVICECONTRACTITEMIMPORT_REMOVE") OrElse shown.Field(Of Boolean)("ISGASREGULATOR"))
+    Assert.True(_dal.ServiceContract.Get(CInt(regulator.ReturnValue)).GetSingleValue(Of Boolean)("ISGASREGULATOR", True))
   End Sub
 
   ''' <summary>The contract lists narrow by what their screens pass: the search text, the order's client and the line's
@@ -141,7 +171,8 @@ Public Class ServiceContractTests
   End Sub
 
   ''' <summary>Data Admin: a saved asset type, haulier and return reason say who saved them; the lookups' flags follow
-  ''' their names (Gas Regulator, Critical, Functional Test, Storage, Repat Asset, Unknown).</summary>
+  ''' their names (Gas Regulator, Critical, Functional Test, Storage, Repat Asset, Unknown), a failure category is a
+  ''' cleaning check by its step type; Active Only keeps the active return reasons.</summary>
   <Fact>
   Public Sub DataAdminRowsSayWhoSavedThemAndLookupsTheirKind()
     Assert.True(_dal.AssetType.Save(5, "IHD", False, Nothing, "SC-EWC", False, False, False).Success)
@@ -160,6 +191,10 @@ Public Class ServiceContractTests
     Assert.True(_dal.ServiceType.Get(4).GetSingleValue(Of Boolean)("ISQUARANTINE", True))
     Assert.Equal({"Repat Asset"}, _dal.WorkflowType.Get().Data.AsEnumerable().Where(Function(r) r.Field(Of Boolean)("ISREPATASSET")).Select(Function(r) r.Field(Of String)("WORKFLOWTYPENAME")))
     Assert.False(_dal.ReturnReason.Get(False).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("RETURNREASONNAME") = "Unknown").Field(Of Boolean)("ISNOTUNKNOWN"))
+    Assert.True(_dal.ReturnReason.Get(True).Data.AsEnumerable().All(Function(r) r.Field(Of Boolean)("ISACTIVE")))
+    Assert.Equal("Storage", _dal.ServiceType_All.Get().Data.AsEnumerable().Single(Function(r) r.Field(Of Integer)("SERVICETYPEID") = 5).Field(Of String)("SERVICETYPEFULLNAME"))
+    Dim wipe = _dal.FailureCategory.Save(Nothing, Nothing, "SC Wipe", "SCW" & haulier.ReturnValue.ToString(), True, 5, False, False, False)
+    Assert.True(_dal.FailureCategory.Get(CInt(wipe.ReturnValue)).GetSingleValue(Of Boolean)("ISCLEANINGCHECK", True))
   End Sub
 
 End Class
@@ -178,12 +213,13 @@ Public Class ClientModelGroupScreenTests
     _form = window.Form
   End Sub
 
-  ''' <summary>Client Details' Model Group Item Repat Asset: a row's Model Group drop-down offers the client's repat groups
-  ''' of its asset type, not its foreign ones.</summary>
+  ''' <summary>Client Details' Model Group Item Repat Asset (an owner's tab): a row's Model Group drop-down and the tab's
+  ''' Model Group filter offer the client's repat groups of its asset type, not its foreign ones.</summary>
   <Fact>
   Public Sub RepatModelGroupItemOffersOnlyTheClientsRepatGroups()
     Dim dal = OpenDal(_db)
     Dim clientId = NewClient(_db, "Repat items")
+    Assert.True(dal.ClientTypeItem_IsSelected.Execute(clientId, 1, True).Success)
     Assert.True(dal.ModelGroup.Save(3, clientId, Nothing, "Foreign " & clientId, Nothing, True, False, True).Success)
     Dim repatGroup = CInt(dal.ModelGroup.Save(3, clientId, Nothing, "Repat " & clientId, Nothing, False, True, True).ReturnValue)
     Assert.True(dal.ModelGroupItem.Save(3000, repatGroup, Nothing).Success)
@@ -198,10 +234,11 @@ Public Class ClientModelGroupScreenTests
                                    grid.BeginEdit(True)
                                    Dim names = CType(CType(grid.EditingControl, ComboBox).DataSource, DataTable).AsEnumerable().Select(Function(r) r.Field(Of String)("MODELGROUPNAME")).ToArray()
                                    grid.CancelEdit()
-                                   Return names
+                                   Dim filter = fields.ModelGroupItem_RepatAsset_ModelGroupIDFilterComboBox.Controls.OfType(Of Telerik.WinControls.UI.RadDropDownList)().Single()
+                                   Return names.Concat(CType(filter.DataSource, DataTable).AsEnumerable().Select(Function(r) r.Field(Of String)("MODELGROUPNAME"))).ToArray()
                                  End Function)
 
-    Assert.Equal({"Repat " & clientId}, offered)
+    Assert.Equal({"Repat " & clientId, "Repat " & clientId}, offered)
   End Sub
 
 End Class
