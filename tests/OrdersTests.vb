@@ -263,8 +263,8 @@ Public Class OrdersTests
 
   ''' <summary>
   ''' Destruction: the order's assets are approved by the screen's filters, the batch destruction at their cage
-  ''' destroys them and makes one unsigned certificate (the client's address, its number as the files' prefix, its
-  ''' assets listed); destroying again finds nothing approved and says so, and recalculating the lines keeps them out
+  ''' destroys them and makes one unsigned certificate (the client's address and key contact's phone, its number as the
+  ''' files' prefix, its assets listed); destroying again finds nothing approved and says so, and recalculating the lines keeps them out
   ''' of stock. Signing needs the signer's signature image; signed, the certificate waits for job 195 (queued), whose
   ''' report takes the image, and is Signed once its files are saved.
   ''' </summary>
@@ -274,6 +274,7 @@ Public Class OrdersTests
     Dim order = NewOrder(_db, "Destruction client")
     Dim addressId = CInt(dal.Address.Save("2 Mill Lane", Nothing, Nothing, Nothing, Nothing, "YO1 1AA", "York").ReturnValue)
     Scalar(_db, "UPDATE dbo.Client SET MainAddressID = @p0 WHERE ClientID = @p1", addressId, order.ClientID)
+    Scalar(_db, "INSERT INTO dbo.Contact (ClientID, FirstName, IsKeyContact, MobilePhone) VALUES (@p0, 'Des', true, '07700 900111')", order.ClientID)
     Dim cage = NewCage(_db)
     CheckIn(dal, order.SalesOrderID, cage, "DES-1", "DES-2")
     ' The Destruction Approval screen's list, with the parameters its Silo sends.
@@ -292,7 +293,7 @@ Public Class OrdersTests
     Assert.Equal(2, certificate.Field(Of Integer)("AssetQty"))
     Assert.Equal("Unsigned", certificate.Field(Of String)("DestructionCertificateStatusName"))
     Dim id = certificate.Field(Of Integer)("DestructionCertificateID")
-    Assert.Equal("2 Mill Lane, York, YO1 1AA", dal.DestructionCertificate.Get(id).Data.Rows(0).Field(Of String)("ConsignmentClientFullAddress"))
+    Assert.Equal({"2 Mill Lane, York, YO1 1AA", "07700 900111"}, {"ConsignmentClientFullAddress", "ConsignmentClientMainPhoneNo"}.Select(Function(c) dal.DestructionCertificate.Get(id).Data.Rows(0).Field(Of String)(c)))
     Assert.Equal("DC" & id.ToString("000000") & " - Assets Destroyed", New GALROREN.Common.Reports.AssetsDestroyed.Custom.Report(id).DocumentFileName)
     Assert.Equal({"DES-1", "DES-2"}, dal.DestructionCertificate_AssetList.Get(id).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")))
 
