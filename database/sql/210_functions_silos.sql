@@ -1494,6 +1494,16 @@ $$;
 
 -- Silos/DBUserRole_SimpleList
 CREATE TYPE dbo."usp_getdbuserrole_simplelist_row" AS ("isautocollapsefilterpanel" boolean, "isautocollapseleftmenu" boolean, "iswindowsuser" boolean, "userroleid" integer);
+CREATE FUNCTION dbo."usp_getdbuserrole_simplelist"("userroleid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getdbuserrole_simplelist_row" LANGUAGE sql STABLE AS $$
+    SELECT t."isautocollapsefilterpanel",
+           t."isautocollapseleftmenu",
+           t."iswindowsuser",
+           t."userroleid"
+    FROM dbo."dbuserrole" t
+    WHERE ($1 IS NULL OR t."userroleid" = $1)
+    ORDER BY t."userroleid"
+$$;
 
 -- ----------------------------------------------------------------------------------------------------
 -- DatabaseBackup
