@@ -254,6 +254,14 @@ RETURNS text LANGUAGE sql STABLE AS $$
                     JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid WHERE c.stocklocationid = l.stockcagestocklocationid))
 $$;
 
+-- The line's handling unit: its own, else its stock cage's parent when that is a handling unit (type 7).
+CREATE FUNCTION dbo.SalesOrderLine_HandlingUnitName(l dbo.salesorderline)
+RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT coalesce(l.handlingunitstocklocationname, (SELECT p.stocklocationname FROM dbo.stocklocation c
+                    JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid AND p.stocklocationtypeid = 7
+                    WHERE c.stocklocationid = l.stockcagestocklocationid))
+$$;
+
 CREATE TYPE dbo."usp_getdispatchorder_stockcagevalidate_row" AS ("isactive" boolean, "iswholestockcage" boolean, "dispatchorderid" integer, "hasdispatchorderstocklocation" boolean, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "locationid" integer, "locationname" text, "pickedmovementcount" integer, "totalassetcount" integer, "isempty" boolean);
 CREATE FUNCTION dbo.usp_GetDispatchOrder_StockCageValidate(DispatchOrderID integer DEFAULT NULL, StockCageStockLocationName text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getdispatchorder_stockcagevalidate_row" LANGUAGE sql STABLE AS $$
@@ -350,8 +358,8 @@ BEGIN
     PERFORM dbo.usp_ProcessDispatchOrder_CalcTotals($2);
 END $$;
 
--- Dispatching a load: every picked asset of its orders is dispatched, the orders are completed and the load
--- takes its dispatch date (today when none is set).
+-- Dispatching a load: the assets on its pallets (On Load, put there by the pallets' Assign, 253) are dispatched, the
+-- orders are completed and the load takes its dispatch date (today when none is set).
 CREATE FUNCTION dbo.usp_ProcessDispatchLoad_Dispatch(DispatchLoadID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE
@@ -361,8 +369,7 @@ DECLARE
 BEGIN
     SELECT coalesce(dl.dispatchdate, current_date) INTO v_date FROM dbo.dispatchload dl WHERE dl.dispatchloadid = $1;
     v_ids := array(SELECT l.salesorderlineid FROM dbo.salesorderline l
-                   JOIN dbo.dispatchloadorder lo ON lo.dispatchorderid = l.dispatchorderid AND lo.dispatchloadid = $1
-                   WHERE l.dispatchapprovedstatusid IN (2, 3));
+                   WHERE l.dispatchapprovedstatusid = 3 AND l.dispatchloadid = $1);
     IF cardinality(v_ids) = 0 THEN
         RAISE EXCEPTION '*The dispatch load has no picked assets to dispatch';
     END IF;

@@ -335,6 +335,7 @@ DECLARE
     v_cage text;
     v_layer text;
 BEGIN
+    PERFORM dbo.DispatchPallet_Check($2, $3);
     v_cage := coalesce((SELECT coalesce(s.stockcagestocklocationname, 'C' || s.stocklocationid) FROM dbo.stocklocation s WHERE s.stocklocationid = $4),
                        (SELECT max(l.stockcagestocklocationname) FROM dbo.salesorderline l WHERE l.stockcagestocklocationid = $4));
     -- The cage's assets go on the pallet's first layer not yet complete (else its first).
@@ -366,6 +367,7 @@ BEGIN
     IF l.dispatchorderid IS DISTINCT FROM $5 OR l.dispatchapprovedstatusid IS DISTINCT FROM 1 THEN
         RAISE EXCEPTION '*The asset % is not waiting to be picked for this dispatch order', coalesce(l.assetserialno, $4::text);
     END IF;
+    PERFORM dbo.DispatchPallet_Check($2, $3, $1);
     UPDATE dbo.salesorderline x SET dispatchapprovedstatusid = 2, dispatchpalletstocklocationname = upper(btrim($2)),
         dispatchlayerstocklocationname = $1,
         dispatchlayerstocklocationfullname = upper(btrim($2)) || coalesce(' - L' || $1, '')

@@ -187,19 +187,19 @@ RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql 
            t."assettypeid",
            t."assettypename",
            t."consignmentclientid",
-           t."isselected",
+           false,
            t."ownerclientid",
            t."salesorderid",
            t."salesorderlineid",
            t."trafficlightid",
-           t."weighbridgeticketname",
+           coalesce(t."weighbridgeticketname", (SELECT o."weighbridgeticketname" FROM dbo."salesorder" o WHERE o."salesorderid" = t."salesorderid")),
            t."assetmodelname",
            t."manufacturername",
            t."manufacturerid",
            t."locationid",
-           t."isallcriticalfail",
-           t."badgeclientname",
-           t."labelclientname",
+           coalesce((SELECT x."assetstatusname" LIKE 'Critical Fail%' FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"), false),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
            t."filterassetmatchtypeid",
            (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
            t."isinstorage",
@@ -209,13 +209,13 @@ RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql 
            t."filterassetstatusid",
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
            t."dispatchorderid",
-           t."handlingunitstocklocationname",
+           dbo.SalesOrderLine_HandlingUnitName(t),
            t."repatassetdecisionid",
            (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."repatassetdecisionid"),
            t."isrepatriation",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."stocklocationfullname",
-           t."stocklocationname",
+           dbo.SalesOrderLine_PlaceName(t),
            t."returnreasonid",
            (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."returnreasonid"),
            t."modelgroupid",
@@ -225,7 +225,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql 
            t."servicecontractid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
     FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."assetserialno" = $2) AND ($3 IS NULL OR t."assettypeid" = $3) AND ($4 IS NULL OR t."consignmentclientid" = $4) AND ($5 IS NULL OR t."ownerclientid" = $5) AND ($6 IS NULL OR t."salesorderid" = $6) AND ($7 IS NULL OR t."manufacturerid" = $7) AND ($8 IS NULL OR t."locationid" = $8) AND ($12 IS NULL OR t."failurecategoryid" = $12) AND t."dispatchorderid" IS NULL AND NOT t."isdestructionapproved" AND dbo.SalesOrderLine_IsInStock(t) AND ($9 IS NULL OR t."filterassetmatchtypeid" = $9) AND ($13 IS NULL OR t."assetstatusid" = $13) AND (NOT coalesce($10, false) OR t."isinstorage") AND (NOT coalesce($11, false) OR NOT t."isinstorage") AND (NOT coalesce($17, false) OR t."isrepatriation") AND ($15 IS NULL OR t."handlingunitstocklocationname" = $15) AND ($16 IS NULL OR t."repatassetdecisionid" = $16) AND ($18 IS NULL OR t."stocklocationname" = $18) AND ($19 IS NULL OR t."returnreasonid" = $19) AND ($20 IS NULL OR t."modelgroupid" = $20) AND ($21 IS NULL OR t."workflowtypeid" = $21) AND ($22 IS NULL OR t."servicecontractid" = $22)
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."assetserialno" = $2) AND ($3 IS NULL OR t."assettypeid" = $3) AND ($4 IS NULL OR t."consignmentclientid" = $4) AND ($5 IS NULL OR t."ownerclientid" = $5) AND ($6 IS NULL OR t."salesorderid" = $6) AND ($7 IS NULL OR t."manufacturerid" = $7) AND ($8 IS NULL OR t."locationid" = $8) AND ($12 IS NULL OR t."failurecategoryid" = $12) AND t."dispatchorderid" IS NULL AND NOT t."isdestructionapproved" AND dbo.SalesOrderLine_IsInStock(t) AND ($9 IS NULL OR t."filterassetmatchtypeid" = $9) AND ($13 IS NULL OR t."assetstatusid" = $13) AND (NOT coalesce($10, false) OR t."isinstorage") AND (NOT coalesce($11, false) OR NOT t."isinstorage") AND (NOT coalesce($17, false) OR t."isrepatriation") AND ($15 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(t)) = upper(btrim($15))) AND ($16 IS NULL OR t."repatassetdecisionid" = $16) AND ($18 IS NULL OR dbo.SalesOrderLine_PlaceName(t) = $18) AND ($19 IS NULL OR t."returnreasonid" = $19) AND ($20 IS NULL OR t."modelgroupid" = $20) AND ($21 IS NULL OR t."workflowtypeid" = $21) AND ($22 IS NULL OR t."servicecontractid" = $22)
     ORDER BY t."salesorderlineid"
 $$;
 
@@ -241,7 +241,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatriationtransferlist_row" LANGUAGE 
            (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
            t."assettypeid",
            t."assettypename",
-           t."badgeclientname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."currentsalesorderid",
            t."currentservicecontractid",
@@ -249,27 +249,27 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatriationtransferlist_row" LANGUAGE 
            t."filterassetstatusid",
            t."isnotpendingtransfer",
            t."ispendingtransfer",
-           t."isselected",
-           t."labelclientname",
+           false,
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
            t."locationid",
            t."manufacturerid",
            t."manufacturername",
            t."ownerclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."ownerclientid"),
            t."pendingtransfersalesorderid",
-           t."pendingtransfersalesorderno",
+           (SELECT o."salesorderno"::text FROM dbo."salesorder" o WHERE o."salesorderid" = t."pendingtransfersalesorderid"),
            t."salesorderid",
            t."salesorderlineid",
            t."salesorderno",
            t."stockcagestocklocationname",
            t."trafficlightid",
            t."consignmentclientid",
-           t."handlingunitstocklocationname",
+           dbo.SalesOrderLine_HandlingUnitName(t),
            t."criticalfailurecategoryid",
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
            t."stocklayerstocklocationfullname"
     FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."assetserialno" = $2) AND ($3 IS NULL OR t."assettypeid" = $3) AND ($4 IS NULL OR t."currentsalesorderid" = $4) AND ($5 IS NULL OR t."currentservicecontractid" = $5) AND ($8 IS NULL OR t."locationid" = $8) AND ($9 IS NULL OR t."manufacturerid" = $9) AND ($10 IS NULL OR t."ownerclientid" = $10) AND ($11 IS NULL OR t."salesorderid" = $11) AND ($12 IS NULL OR t."stockcagestocklocationname" = $12) AND ($13 IS NULL OR t."consignmentclientid" = $13) AND ($14 IS NULL OR t."handlingunitstocklocationname" = $14) AND ($15 IS NULL OR t."criticalfailurecategoryid" = $15)
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."assetserialno" = $2) AND ($3 IS NULL OR t."assettypeid" = $3) AND ($4 IS NULL OR t."currentsalesorderid" = $4) AND ($5 IS NULL OR t."currentservicecontractid" = $5) AND ($8 IS NULL OR t."locationid" = $8) AND ($9 IS NULL OR t."manufacturerid" = $9) AND ($10 IS NULL OR t."ownerclientid" = $10) AND ($11 IS NULL OR t."salesorderid" = $11) AND ($12 IS NULL OR t."stockcagestocklocationname" = $12) AND ($13 IS NULL OR t."consignmentclientid" = $13) AND ($14 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(t)) = upper(btrim($14))) AND ($15 IS NULL OR t."criticalfailurecategoryid" = $15)
     ORDER BY t."salesorderlineid"
 $$;
 

@@ -38,7 +38,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE 
            t."dispatchapproveddate",
            t."isinstorage",
            t."isnotinstorage",
-           t."isselected",
+           false,
            t."locationid",
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
            t."manufacturerid",
@@ -51,7 +51,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE 
            t."dispatchapproveddatetime",
            t."dispatchapproveduserinitials",
            true,
-           t."handlingunitstocklocationname",
+           dbo.SalesOrderLine_HandlingUnitName(t),
            t."repatassetdecisionid",
            (SELECT x."repatassetdecisionname" FROM dbo."repatassetdecision" x WHERE x."repatassetdecisionid" = t."repatassetdecisionid"),
            t."salesorderno",
@@ -61,7 +61,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE 
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            (SELECT x."dispatchapprovedstatusname" FROM dbo."dispatchapprovedstatus" x WHERE x."dispatchapprovedstatusid" = t."dispatchapprovedstatusid"),
            t."stocklocationfullname",
-           t."stocklocationname"
+           dbo.SalesOrderLine_PlaceName(t)
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR t."assetmodelid" = $1)
       AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
@@ -73,10 +73,10 @@ RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE 
       AND ($8 IS NULL OR t."manufacturerid" = $8)
       AND ($9 IS NULL OR t."salesorderid" = $9)
       AND ($10 IS NULL OR t."dispatchorderid" = $10)
-      AND ($12 IS NULL OR upper(t."handlingunitstocklocationname") = upper($12))
+      AND ($12 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(t)) = upper(btrim($12)))
       AND ($13 IS NULL OR t."repatassetdecisionid" = $13)
       AND ($14 IS NULL OR t."criticalfailurecategoryid" = $14)
       AND ($15 IS NULL OR t."consignmentclientid" = $15)
-      AND ($16 IS NULL OR upper(t."stocklocationname") = upper($16))
+      AND ($16 IS NULL OR upper(dbo.SalesOrderLine_PlaceName(t)) = upper(btrim($16)))
     ORDER BY t."salesorderlineid"
 $$;

@@ -1,5 +1,7 @@
 -- Consignment Loads (Silos/SalesOrderLoad): a load's cancelled text is a text (when it was cancelled, 255's
--- usp_ProcessSalesOrderLoad_Cancel), as SalesOrderLoad.Details reads it; its originators are its orders'.
+-- usp_ProcessSalesOrderLoad_Cancel), as SalesOrderLoad.Details reads it; its originators are its orders'. Of its orders
+-- not cancelled: Delivered when all are delivered, Delivered Partial when some are, Complete when all are complete (Order
+-- Complete or Fully Invoiced, as the orders list's All Not Complete counts them, 257).
 -- 210_functions_silos.sql leaves this procedure to this file.
 DO $$ BEGIN
     IF (SELECT data_type FROM information_schema.columns WHERE table_schema = 'dbo' AND table_name = 'salesorderload'
@@ -32,15 +34,18 @@ RETURNS SETOF dbo."usp_getsalesorderload_row" LANGUAGE sql STABLE AS $$
            t."salesorderloadstatusname",
            t."trafficlightid",
            t."iscancelled",
-           t."iscomplete",
-           t."isdelivered",
+           o.n > 0 AND o.complete = o.n,
+           o.n > 0 AND o.delivered = o.n,
            t."addedtext",
            t."cancelledtext",
            t."loadfullname",
-           t."isdeliveredpartial",
+           o.delivered > 0 AND o.delivered < o.n,
            dbo.SalesOrderLoad_OriginatorNames(t."salesorderloadid"),
            t."loadnotext"
-    FROM dbo."salesorderload" t
+    FROM dbo."salesorderload" t,
+         LATERAL (SELECT count(*) AS n, count(*) FILTER (WHERE x.salesorderstatusid IN (9, 12)) AS complete,
+                         count(*) FILTER (WHERE x.actualdeliverydatetime IS NOT NULL OR x.salesorderstatusid NOT IN (1, 2, 11)) AS delivered
+                  FROM dbo."salesorder" x WHERE x."salesorderloadid" = t."salesorderloadid" AND x.salesorderstatusid IS DISTINCT FROM 7) o
     WHERE ($1 IS NULL OR t."salesorderloadid" = $1)
     ORDER BY t."salesorderloadid"
 $$;

@@ -240,11 +240,14 @@ RETURNS SETOF dbo."usp_getmovement_stocktakelist_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/Movement_DispatchPalletList: Dispatch Pallet Details' asset movements: the assets picked onto the pallet (the order
--- lines that hold it, as its movement count does, 382), from their cage's layer to the pallet's layer; Dispatched once gone.
+-- lines that hold it, as its movement count does, 382), from their cage's layer to the pallet's layer, by whom the pick's
+-- movement names (256); Dispatched once gone.
 CREATE TYPE dbo."usp_getmovement_dispatchpalletlist_row" AS ("addedtext" text, "assetmodelname" text, "assetserialno" text, "assettypename" text, "consignmentclientname" text, "filterdispatchpalletstocklocationid" integer, "fromstocklocationfullname" text, "manufacturername" text, "movementid" integer, "movementtypename" text, "ownerclientname" text, "salesorderno" integer, "servicecontractname" text, "tostocklocationfullname" text);
 CREATE FUNCTION dbo."usp_getmovement_dispatchpalletlist"("filterdispatchpalletstocklocationid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getmovement_dispatchpalletlist_row" LANGUAGE sql STABLE AS $$
-    SELECT l."dispatchedtext",
+    SELECT coalesce((SELECT m."addedtext" FROM dbo."movement" m WHERE m."salesorderlineid" = l."salesorderlineid"
+                     AND m."dispatchorderid" = l."dispatchorderid" AND m."istodispatchlayer" ORDER BY m."movementid" DESC LIMIT 1),
+                    l."dispatchedtext"),
            (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = l."assetmodelid"),
            l."assetserialno",
            (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = l."assettypeid"),

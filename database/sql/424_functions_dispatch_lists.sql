@@ -16,14 +16,6 @@ RETURNS boolean LANGUAGE sql IMMUTABLE AS $$
     SELECT NOT coalesce(o.iscomplete, false) AND NOT coalesce(o.iscancelled, false)
 $$;
 
--- The line's handling unit: its own, else its stock cage's parent when that is a handling unit (type 7).
-CREATE FUNCTION dbo.SalesOrderLine_HandlingUnitName(l dbo.salesorderline)
-RETURNS text LANGUAGE sql STABLE AS $$
-    SELECT coalesce(l.handlingunitstocklocationname, (SELECT p.stocklocationname FROM dbo.stocklocation c
-                    JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid AND p.stocklocationtypeid = 7
-                    WHERE c.stocklocationid = l.stockcagestocklocationid))
-$$;
-
 -- A dispatch order's asset lines (Silos/DispatchOrderAssetType_List): each line counts the order's assets of its asset
 -- type (and model, when it names one) by where they are, and what is left of its Max Assets; Dispatch Approval refuses
 -- more assets than Remaining.
@@ -69,7 +61,8 @@ RETURNS SETOF dbo."usp_getdispatchorder_bydispatchloadid_row" LANGUAGE sql STABL
 $$;
 
 -- Dispatch Order Details: besides its stored totals (usp_ProcessDispatchOrder_CalcTotals), the order's type, the sum
--- of its asset lines' Max Assets, its movements, pallets still in use and the client's mixed repat stock cages.
+-- of its asset lines' Max Assets, its movements (Chargeable Movement: who made the last and when), pallets still in use
+-- and the client's mixed repat stock cages.
 CREATE TYPE dbo."usp_getdispatchorder_row" AS ("clientporef" text, "dispatchorderid" integer, "dispatchtoclientid" integer, "orderdatetime" timestamp, "dispatchordertypeid" integer, "notes" text, "consignmentclientid" integer, "dispatchorderno" integer, "dispatchorderstatusname" text, "trafficlightid" integer, "iscancelled" boolean, "dispatchordernotext" text, "dispatchtoaddressid" integer, "dispatchtofulladdress" text, "consignmentclientname" text, "dispatchtoclientname" text, "dispatchorderfilecount" integer, "issingle" boolean, "subtitletext" text, "lastdispatcheddatetime" timestamp, "totalassetcount" integer, "dispatchapprovedassetcount" integer, "dispatchedassetcount" integer, "dispatchorderimport_invalidcount" integer, "dispatchorderimport_validcount" integer, "hasdispatchorderimport" boolean, "hasinvalidimport" boolean, "hasnodispatchorderimport" boolean, "hasvalidimport" boolean, "isspecifiedserialno" boolean, "stocklocation_dispatchpalletcount" integer, "stocklocation_stockcagecount" integer, "isavailabletoprocess" boolean, "isnotavailabletoprocess" boolean, "dispatchorderpriorityid" integer, "pickedpercent" numeric, "chargeablemovementtext" text, "hasmovement" boolean, "hasactivedispatchpallet" boolean, "availabletoprocesstext" text, "maxassetcount" integer, "dispatchorderfullname" text, "dispatchloadordercount" integer, "isrepatriation" boolean, "ownerclientid" integer, "ismixedrepatstockcage" boolean, "pickingcompletedate" date, "hasnoundodispatchapprovalimport" boolean, "hasundodispatchapprovalimport" boolean, "hasundodispatchapprovalimport_invalidimport" boolean, "hasundodispatchapprovalimport_validimport" boolean, "undodispatchapprovalimport_invalidcount" integer, "undodispatchapprovalimport_validcount" integer, "iscomplete" boolean, "isnotcomplete" boolean, "completedtext" text);
 CREATE FUNCTION dbo."usp_getdispatchorder"("dispatchorderid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getdispatchorder_row" LANGUAGE sql STABLE AS $$
@@ -82,7 +75,8 @@ RETURNS SETOF dbo."usp_getdispatchorder_row" LANGUAGE sql STABLE AS $$
            t.dispatchedassetcount, t.dispatchorderimport_invalidcount, t.dispatchorderimport_validcount, t.hasdispatchorderimport,
            t.hasinvalidimport, t.hasnodispatchorderimport, t.hasvalidimport, t.isspecifiedserialno, t.stocklocation_dispatchpalletcount,
            t.stocklocation_stockcagecount, t.isavailabletoprocess, t.isnotavailabletoprocess, t.dispatchorderpriorityid, t.pickedpercent,
-           t.chargeablemovementtext,
+           (SELECT m.addedtext FROM dbo.movement m WHERE t.dispatchorderid IN (m.dispatchorderid, m.chargeabledispatchorderid)
+            ORDER BY m.movementid DESC LIMIT 1),
            EXISTS (SELECT 1 FROM dbo.movement m WHERE t.dispatchorderid IN (m.dispatchorderid, m.chargeabledispatchorderid)),
            EXISTS (SELECT 1 FROM dbo.stocklocation s WHERE s.stocklocationtypeid = 8 AND s.dispatchorderid = t.dispatchorderid
                    AND coalesce(s.isactive, true)),
@@ -365,7 +359,7 @@ RETURNS SETOF dbo."usp_getmovement_dispatchorderprocessedlist_row" LANGUAGE sql 
            (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
            t.addedbyuid = dbo.fn_CurrentDBUserID(), t.addeddatetime >= current_date,
            (SELECT x.modelgroupname FROM dbo.modelgroup x WHERE x.modelgroupid = t.modelgroupid),
-           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = coalesce(t.ownerclientid, l.ownerclientid, l.compositeownerclientid)),
            (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid),
            t.movementid, t.tostocklocationfullname, t.addedtext, t.toparentstocklocationid, t.tostocklocationid,
            coalesce((SELECT s.stocklocationtypeid = 9 FROM dbo.stocklocation s WHERE s.stocklocationid = t.tostocklocationid), false),
@@ -391,7 +385,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_operativedestructionlist_row" LANGUAGE 
     SELECT t.assetid, t.assetmodelname, t.assetserialno, (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = t.assetstatusid),
            t.assettypename, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.badgeclientid), t.consignmentclientid, t.destroyedtext,
            t.isdestroyed, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.labelclientid), t.manufacturername,
-           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid), t.salesorderid, t.salesorderlineid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = coalesce(t.ownerclientid, t.compositeownerclientid)), t.salesorderid, t.salesorderlineid,
            (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid), t.trafficlightid,
            coalesce(t.weighbridgeticketname, (SELECT o.weighbridgeticketname FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid)),
            t.stockcagestocklocationname, t.stocklayerstocklocationfullname
