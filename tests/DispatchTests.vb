@@ -94,7 +94,8 @@ Public Class DispatchTests
   End Sub
 
   ''' <summary>
-  ''' Dispatch Approval lists the client's assets in stock on no dispatch order and not approved for destruction;
+  ''' Dispatch Approval lists the client's assets in stock on no dispatch order and not approved for destruction, with their
+  ''' badge and label clients;
   ''' approved, an asset leaves that list for the Undo Dispatch Approval list, whose ticked row (Undo) takes it off again.
   ''' </summary>
   <Fact>
@@ -102,11 +103,16 @@ Public Class DispatchTests
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Dispatch approval " & Guid.NewGuid().ToString("N").Substring(0, 6))
     Dim free = "DAF-" & order.SalesOrderID, doomed = "DAD-" & order.SalesOrderID
-    CheckIn(dal, order.SalesOrderID, NewCage(_db), free, doomed)
+    Dim cage = NewCage(_db)
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=free, BadgeClientID:=order.ClientID, LabelClientID:=order.ClientID, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
+    CheckIn(dal, order.SalesOrderID, cage, doomed)
     Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(AssetSerialNo:=doomed, SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
     Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
     Dim listed = Function() dal.SalesOrderLine_DispatchApprovalList.Get(ConsignmentClientID:=order.ClientID, DispatchOrderID:=dispatchOrderId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")).ToList()
     Assert.Equal({free}, listed())
+    Dim approvable = dal.SalesOrderLine_DispatchApprovalList.Get(ConsignmentClientID:=order.ClientID).Data.Rows(0)
+    Dim clientName = CStr(Scalar(_db, "SELECT ClientName FROM dbo.Client WHERE ClientID = @p0", order.ClientID))
+    Assert.Equal({clientName, clientName}, {approvable.Field(Of String)("BadgeClientName"), approvable.Field(Of String)("LabelClientName")})
 
     Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", free))
     Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
@@ -221,7 +227,7 @@ Public Class DispatchTests
   ''' <summary>
   ''' A certificate of destruction names the set-up's document control text, the client's WEEE contact and the permit in
   ''' force on its destroyed date (a WEEE permit makes a WEEE certificate); Asset Destruction lists each asset of the cage
-  ''' with its label client and its order's receipt reference.
+  ''' with its label client, its order's receipt reference and its owner.
   ''' </summary>
   <Fact>
   Public Sub CertificateNamesItsPermitAndWeeeContact()
@@ -230,9 +236,10 @@ Public Class DispatchTests
     Dim order = NewOrder(_db, name)
     Dim cage = NewCage(_db)
     CheckIn(dal, order.SalesOrderID, cage, "CPW-" & order.SalesOrderID)
+    Assert.True(dal.SalesOrder_CalcTotals.Execute(order.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
     Scalar(_db, "UPDATE dbo.SalesOrder SET WeighbridgeTicketName = 'WB-' || SalesOrderID WHERE SalesOrderID = @p0; UPDATE dbo.SalesOrderLine SET LabelClientID = @p1 WHERE SalesOrderID = @p0", order.SalesOrderID, order.ClientID)
     Dim listed = dal.SalesOrderLine_OperativeDestructionList.Get(cage).Data.Rows.Cast(Of DataRow)().Single()
-    Assert.Equal((name, "WB-" & order.SalesOrderID), (listed.Field(Of String)("LabelClientName"), listed.Field(Of String)("WeighbridgeTicketName")))
+    Assert.Equal((name, "WB-" & order.SalesOrderID, name), (listed.Field(Of String)("LabelClientName"), listed.Field(Of String)("WeighbridgeTicketName"), listed.Field(Of String)("OwnerClientName")))
 
     Assert.True(dal.Contact.Save(Nothing, order.ClientID, Nothing, Nothing, Nothing, Nothing, "Ada", True, False, "Lane", Nothing, Nothing, Nothing, "Compliance Lead", Nothing, True, False, False, False, False, False, False).Success)
     Scalar(_db, "INSERT INTO dbo.DestructionPermit (PermitNo, FromDate, ToDate, IsWEEE) VALUES ('EPR-OLD', current_date - 400, current_date - 1, false), ('EPR-' || @p0, current_date - 1, current_date + 1, true)", order.SalesOrderID)
@@ -248,20 +255,25 @@ Public Class DispatchTests
   End Sub
 
   ''' <summary>
-  ''' Picking by the pick dialog: the scanned asset of an order made available to pick goes on a new dispatch pallet,
-  ''' which, closed, is offered to a dispatch load; put on the load and dispatched, the asset is Dispatched, the load
-  ''' shows it and the pallet is Dispatched. An open pallet is not offered to a load.
+  ''' Picking by the pick dialog: the scanned asset of an order made available to pick goes on a new dispatch pallet
+  ''' (a pallet or layer that does not exist is refused), which, closed, is offered to a dispatch load; put on the load
+  ''' and dispatched, the asset is Dispatched, the load shows it and the pallet is Dispatched, while the order's asset on
+  ''' another pallet stays picked. An open pallet is not offered to a load. Dispatch Loads lists the load by its status
+  ''' with its pallets and dispatch-to client and address.
   ''' </summary>
   <Fact>
   Public Sub PickedPalletIsLoadedOnceClosedAndDispatched()
     Dim dal = OpenDataLayer(_db)
     Dim clientName = "Dispatch pick " & Guid.NewGuid().ToString("N").Substring(0, 6)
     Dim order = NewOrder(_db, clientName)
-    Dim serial = "DPK-" & order.SalesOrderID
-    CheckIn(dal, order.SalesOrderID, NewCage(_db), serial)
+    Dim serial = "DPK-" & order.SalesOrderID, other = "DPO-" & order.SalesOrderID
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), serial, other)
+    Assert.True(dal.SalesOrder_CalcTotals.Execute(order.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
     Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
     Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial))
+    Dim otherId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", other))
     Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
+    Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(otherId, dispatchOrderId, False).Success)
     Assert.True(dal.DispatchOrder_AvailableToProcess.Execute(dispatchOrderId, False).Success)
 
     Dim asset = dal.Asset_DispatchOrderProcessing.Get(CInt(Scalar(_db, "SELECT AssetID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId))).Data.Rows(0)
@@ -270,10 +282,22 @@ Public Class DispatchTests
     Assert.True(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 1, Nothing, "R1").Success)
     Dim pallet = dal.StockLocation_SuggestedDispatchPallet.Get(asset.Field(Of Integer)("AssetID"), dispatchOrderId).Data.Rows(0)
     Dim palletId = pallet.Field(Of Integer)("DispatchPalletStockLocationID")
-    Dim picked = dal.SalesOrderLine_DispatchLayerStockLocationID.Execute("1", pallet.Field(Of String)("DispatchPalletStockLocationName"), Nothing, lineId, dispatchOrderId, Nothing, Nothing, Nothing, Nothing)
+    Dim pick = Function(layerName As String, palletName As String, id As Integer) dal.SalesOrderLine_DispatchLayerStockLocationID.Execute(layerName, palletName, Nothing, id, dispatchOrderId, Nothing, Nothing, Nothing, Nothing)
+    Assert.Contains("Dispatch Pallet 'P0' does not exist", pick("1", "P0", lineId).ErrorMessage)
+    Assert.Contains("has no layer '9'", pick("9", pallet.Field(Of String)("DispatchPalletStockLocationName"), lineId).ErrorMessage)
+    Assert.Equal(1, CInt(Scalar(_db, "SELECT DispatchApprovedStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId)))
+    Dim picked = pick("1", pallet.Field(Of String)("DispatchPalletStockLocationName"), lineId)
     Assert.True(picked.Success, picked.ErrorMessage)
+    Dim otherPallet = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 1, Nothing, Nothing).ReturnValue)
+    Assert.True(pick("1", "P" & otherPallet, otherId).Success)
+    ' The pallet's Asset Movements name who moved the asset; the order's Processed tab its owner; Dispatch Order Details
+    ' its Chargeable Movement.
+    Dim today = Date.Today.ToString("dd/MM/yyyy")
+    Assert.Contains(today, dal.Movement_DispatchPalletList.Get(palletId).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("AddedText"))
+    Assert.Equal(clientName, dal.Movement_DispatchOrderProcessedList.Get(False, False, Nothing, dispatchOrderId).Data.Rows(0).Field(Of String)("OwnerClientName"))
+    Assert.Contains(today, dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of String)("ChargeableMovementText"))
     ' the pick is the order's movement: its Processed tab lists it and its View Movement shows
-    Assert.Equal(serial, dal.Movement_DispatchOrderProcessedList.Get(False, False, Nothing, dispatchOrderId).Data.Rows(0).Field(Of String)("AssetSerialNo"))
+    Assert.Contains(serial, dal.Movement_DispatchOrderProcessedList.Get(False, False, Nothing, dispatchOrderId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")))
     Assert.True(dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of Boolean)("HasMovement"))
     ' The pallet's label names the order's client, dispatch-to client and address; its layer grid names layer 1 with the asset.
     Dim label = dal.StockLocation_DispatchPalletLabel.Get(palletId).Data.Rows(0)
@@ -299,6 +323,11 @@ Public Class DispatchTests
     Assert.Equal(1, shown.Field(Of Integer)("AssetCount"))
     Assert.False(shown.Field(Of Boolean)("IsAllOpen"))
     Assert.Equal(7, CInt(Scalar(_db, "SELECT AssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId)))
+    Assert.Equal(2, CInt(Scalar(_db, "SELECT DispatchApprovedStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", otherId)))
+    Dim loadsListed = Function(status As Integer) dal.DispatchLoad_List.Get(FilterDispatchLoadStatusID:=status).Data.AsEnumerable().Where(Function(r) r.Field(Of Integer)("DispatchLoadID") = loadId).ToList()
+    Assert.Empty(loadsListed(-1))
+    Dim listedLoad = loadsListed(3).Single()
+    Assert.Equal((1, clientName, "9 Quay Street, Hull, HU2 2BB"), (listedLoad.Field(Of Integer)("DispatchPalletCount"), listedLoad.Field(Of String)("DispatchToClientNameText"), listedLoad.Field(Of String)("DispatchToShortAddress")))
     Assert.Equal("Dispatched", dal.StockLocation_DispatchPallet.Get(palletId).Data.Rows(0).Field(Of String)("StockLocationStatusName"))
     ' The pallet's, the load's and the order's asset tabs each list the asset, with its layer, order number and approver.
     Dim onPallet = dal.Asset_DispatchPalletList.Get(Nothing, palletId).Data.Rows.Cast(Of DataRow)().Single()
@@ -313,7 +342,8 @@ Public Class DispatchTests
   End Sub
 
   ''' <summary>
-  ''' Pick Whole Stock Cage puts the cage's assets on the pallet's first layer, so Dispatch Pallet Details counts them there.
+  ''' Pick Whole Stock Cage puts the cage's assets on the pallet's first layer, so Dispatch Pallet Details counts them there;
+  ''' a pallet that does not exist is refused and leaves them to pick.
   ''' </summary>
   <Fact>
   Public Sub WholeStockCagePickedOntoAPalletIsCountedOnItsLayer()
@@ -332,6 +362,7 @@ Public Class DispatchTests
     Assert.Empty(dal.DispatchOrderStockLocation_List.Get(DispatchOrderPriorityID:=3, StockCageStockLocationName:=cage).Data.Rows)
     Dim palletId = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 2, Nothing, Nothing).ReturnValue)
 
+    Assert.Contains("Dispatch Pallet 'P0' does not exist", dal.SalesOrderLine_DispatchPalletStockLocationID.Execute(dispatchOrderId, "P0", Nothing, CInt(cage.Substring(1))).ErrorMessage)
     Dim picked = dal.SalesOrderLine_DispatchPalletStockLocationID.Execute(dispatchOrderId, "P" & palletId, Nothing, CInt(cage.Substring(1)))
     Assert.True(picked.Success, picked.ErrorMessage)
     Dim layers = dal.StockLocation_DispatchLayerList.Get(palletId).Data.AsEnumerable().Select(Function(r) (r.Field(Of String)("StockLocationName"), r.Field(Of Integer)("AssetCount")))

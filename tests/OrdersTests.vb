@@ -168,8 +168,8 @@ Public Class OrdersTests
     File.Delete(workbook)
   End Sub
 
-  ''' <summary>Consignment Loads: Load Details reads a new load's number, cancelled text (none) and status (Open), and once the load
-  ''' is cancelled the text of when.</summary>
+  ''' <summary>Consignment Loads: Load Details reads a new load's number, cancelled text (none) and status (Open), Delivered
+  ''' Partial and Delivered as its orders are delivered, and once the load is cancelled the text of when.</summary>
   <Fact>
   Public Sub ConsignmentLoadDetailsReadsItsCancelledText()
     Dim dal = OpenDataLayer(_db)
@@ -177,6 +177,18 @@ Public Class OrdersTests
     Assert.True(saved.Success, saved.ErrorMessage)
     Dim load = dal.SalesOrderLoad.Get(CInt(saved.ReturnValue))
     Assert.Equal({"CL" & CInt(saved.ReturnValue).ToString("000000"), Nothing, "Open"}, {load.GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.LOADNOTEXT), load.GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.CANCELLEDTEXT), load.GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.SALESORDERLOADSTATUSNAME)})
+    Dim a = NewOrder(_db, "Load delivered A"), b = NewOrder(_db, "Load delivered B")
+    Assert.True(dal.SalesOrder_SalesOrderLoadID.Save(a.SalesOrderID, CInt(saved.ReturnValue)).Success)
+    Assert.True(dal.SalesOrder_SalesOrderLoadID.Save(b.SalesOrderID, CInt(saved.ReturnValue)).Success)
+    Dim flags = Function()
+                  dal.ExpireAllCache()
+                  Dim r = dal.SalesOrderLoad.Get(CInt(saved.ReturnValue)).Data.Rows(0)
+                  Return (r.Field(Of Boolean)("IsDeliveredPartial"), r.Field(Of Boolean)("IsDelivered"), r.Field(Of Boolean)("IsComplete"))
+                End Function
+    Scalar(_db, "UPDATE dbo.SalesOrder SET ActualDeliveryDateTime = localtimestamp WHERE SalesOrderID = @p0", a.SalesOrderID)
+    Assert.Equal((True, False, False), flags())
+    Scalar(_db, "UPDATE dbo.SalesOrder SET ActualDeliveryDateTime = localtimestamp WHERE SalesOrderID = @p0", b.SalesOrderID)
+    Assert.Equal((False, True, False), flags())
     Assert.True(dal.SalesOrderLoad_Cancel.Execute(CInt(saved.ReturnValue)).Success)
     dal.ExpireAllCache()
     Assert.StartsWith(Date.Now.ToString("dd/MM/yyyy"), dal.SalesOrderLoad.Get(CInt(saved.ReturnValue)).GetSingleValue(Of String)(Silos.SalesOrderLoad.Fields.CANCELLEDTEXT))
@@ -369,6 +381,9 @@ Public Class OrdersTests
 
     Dim loadId = CInt(Scalar(_db, "INSERT INTO dbo.DispatchLoad (DriverName) VALUES ('Driver') RETURNING DispatchLoadID"))
     Assert.True(dal.DispatchLoadOrder.Save(loadId, Nothing, dispatchOrderId, Nothing).Success)
+    ' Dispatch takes the assets put on the load (Assign Dispatch Load's Assign All), not every picked asset of its orders.
+    Assert.StartsWith("*The dispatch load has no picked assets", dal.DispatchLoad_Dispatch.Execute(loadId).ErrorMessage)
+    Assert.True(dal.StockLocation_AssignAllDispatchPalletDispatchLoadID.Execute(loadId, dispatchOrderId).Success)
     Dim dispatched = dal.DispatchLoad_Dispatch.Execute(loadId)
     Assert.True(dispatched.Success, dispatched.ErrorMessage)
 
