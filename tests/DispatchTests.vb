@@ -95,7 +95,7 @@ Public Class DispatchTests
 
   ''' <summary>
   ''' Dispatch Approval lists the client's assets in stock on no dispatch order and not approved for destruction, with their
-  ''' badge and label clients;
+  ''' badge and label clients and stock item (its cage, by which the undo list is filtered too);
   ''' approved, an asset leaves that list for the Undo Dispatch Approval list, whose ticked row (Undo) takes it off again.
   ''' </summary>
   <Fact>
@@ -112,13 +112,14 @@ Public Class DispatchTests
     Assert.Equal({free}, listed())
     Dim approvable = dal.SalesOrderLine_DispatchApprovalList.Get(ConsignmentClientID:=order.ClientID).Data.Rows(0)
     Dim clientName = CStr(Scalar(_db, "SELECT ClientName FROM dbo.Client WHERE ClientID = @p0", order.ClientID))
-    Assert.Equal({clientName, clientName}, {approvable.Field(Of String)("BadgeClientName"), approvable.Field(Of String)("LabelClientName")})
+    Assert.Equal({clientName, clientName, cage}, {approvable.Field(Of String)("BadgeClientName"), approvable.Field(Of String)("LabelClientName"), approvable.Field(Of String)("StockLocationName")})
 
     Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", free))
     Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
     dal.ExpireAllCache()
     Assert.Empty(listed())
-    Dim row = dal.SalesOrderLine_UndoDispatchApprovalList.Get(DispatchOrderID:=dispatchOrderId).Data.Rows.Cast(Of DataRow)().Single()
+    Dim row = dal.SalesOrderLine_UndoDispatchApprovalList.Get(DispatchOrderID:=dispatchOrderId, StockLocationName:=cage).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(cage, row.Field(Of String)("StockLocationName"))
     Dim undone = dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, row.Field(Of Boolean?)("Undo").GetValueOrDefault())
     Assert.True(undone.Success, undone.ErrorMessage)
     Assert.Equal(0L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)))
@@ -258,8 +259,8 @@ Public Class DispatchTests
   ''' Picking by the pick dialog: the scanned asset of an order made available to pick goes on a new dispatch pallet
   ''' (a pallet or layer that does not exist is refused), which, closed, is offered to a dispatch load; put on the load
   ''' and dispatched, the asset is Dispatched, the load shows it and the pallet is Dispatched, while the order's asset on
-  ''' another pallet stays picked. An open pallet is not offered to a load. Dispatch Loads lists the load by its status
-  ''' with its pallets and dispatch-to client and address.
+  ''' another pallet stays picked (the order is not completed). An open pallet is not offered to a load. Dispatch Loads
+  ''' lists the load by its status with its pallets and dispatch-to client and address.
   ''' </summary>
   <Fact>
   Public Sub PickedPalletIsLoadedOnceClosedAndDispatched()
@@ -324,6 +325,7 @@ Public Class DispatchTests
     Assert.False(shown.Field(Of Boolean)("IsAllOpen"))
     Assert.Equal(7, CInt(Scalar(_db, "SELECT AssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId)))
     Assert.Equal(2, CInt(Scalar(_db, "SELECT DispatchApprovedStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", otherId)))
+    Assert.Equal((False, Nothing), (dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of Boolean)("IsComplete"), dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of String)("CompletedText")))
     Dim loadsListed = Function(status As Integer) dal.DispatchLoad_List.Get(FilterDispatchLoadStatusID:=status).Data.AsEnumerable().Where(Function(r) r.Field(Of Integer)("DispatchLoadID") = loadId).ToList()
     Assert.Empty(loadsListed(-1))
     Dim listedLoad = loadsListed(3).Single()

@@ -386,9 +386,9 @@ BEGIN
     WHERE dl.dispatchloadid = $1;
     FOR v_orderid IN SELECT lo.dispatchorderid FROM dbo.dispatchloadorder lo WHERE lo.dispatchloadid = $1 LOOP
         UPDATE dbo.dispatchorder o SET lastdispatcheddatetime = localtimestamp, dispatcheddate = v_date, dispatchloadid = $1,
-            iscomplete = NOT EXISTS (SELECT 1 FROM dbo.salesorderline l WHERE l.dispatchorderid = o.dispatchorderid
-                                     AND l.dispatchapprovedstatusid <> 4),
-            completedtext = to_char(localtimestamp, 'DD/MM/YYYY HH24:MI')
+            iscomplete = c.done, completedtext = CASE WHEN c.done THEN to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') END
+        FROM (SELECT NOT EXISTS (SELECT 1 FROM dbo.salesorderline l WHERE l.dispatchorderid = v_orderid
+                                 AND l.dispatchapprovedstatusid <> 4) AS done) c
         WHERE o.dispatchorderid = v_orderid;
         PERFORM dbo.usp_ProcessDispatchOrder_CalcTotals(v_orderid);
     END LOOP;

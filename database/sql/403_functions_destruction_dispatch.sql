@@ -25,7 +25,8 @@ LANGUAGE sql AS $$
 $$;
 
 -- (was generated) Silos/SalesOrderLine_UndoDispatchApprovalList: every line listed is one to undo, so its Undo is true
--- (the screen sends each ticked row's Undo to usp_ProcessSalesOrderLine_ApproveDispatch).
+-- (the screen sends each ticked row's Undo to usp_ProcessSalesOrderLine_ApproveDispatch); each with its handling unit and
+-- stock item (cage, its Stock Item Ref).
 CREATE TYPE dbo."usp_getsalesorderline_undodispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "dispatchapproveddate" date, "isinstorage" boolean, "isnotinstorage" boolean, "isselected" boolean, "locationid" integer, "locationname" text, "manufacturerid" integer, "manufacturername" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "dispatchorderid" integer, "dispatchapprovedbyuid" integer, "dispatchapproveddatetime" timestamp, "dispatchapproveduserinitials" text, "undo" boolean, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "salesorderno" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "consignmentclientid" integer, "consignmentclientname" text, "dispatchapprovedstatusname" text, "stocklocationfullname" text, "stocklocationname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_undodispatchapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchapproveddate" date DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "dispatchapprovedbyuid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE sql STABLE AS $$
@@ -61,7 +62,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE 
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            (SELECT x."dispatchapprovedstatusname" FROM dbo."dispatchapprovedstatus" x WHERE x."dispatchapprovedstatusid" = t."dispatchapprovedstatusid"),
            t."stocklocationfullname",
-           dbo.SalesOrderLine_PlaceName(t)
+           dbo.SalesOrderLine_StockCageName(t)
     FROM dbo."salesorderline" t
     WHERE ($1 IS NULL OR t."assetmodelid" = $1)
       AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
@@ -77,6 +78,6 @@ RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE 
       AND ($13 IS NULL OR t."repatassetdecisionid" = $13)
       AND ($14 IS NULL OR t."criticalfailurecategoryid" = $14)
       AND ($15 IS NULL OR t."consignmentclientid" = $15)
-      AND ($16 IS NULL OR upper(dbo.SalesOrderLine_PlaceName(t)) = upper(btrim($16)))
+      AND ($16 IS NULL OR upper(dbo.SalesOrderLine_StockCageName(t)) = upper(btrim($16)))
     ORDER BY t."salesorderlineid"
 $$;
