@@ -483,15 +483,19 @@ CREATE FUNCTION dbo."usp_getasset_simplesearch"("dbsearchtext" text DEFAULT NULL
 RETURNS SETOF dbo."usp_getasset_simplesearch_row" LANGUAGE sql STABLE AS $$
     SELECT t."assetid",
            t."ischeckinphotoreq",
-           t."isinstock",
+           t."isinstock" OR (l.checkedindate IS NOT NULL AND l.dispatcheddate IS NULL AND l.destroyeddate IS NULL
+                             AND NOT coalesce(l.isdestroyed, false)), -- caged, or its line checked in and not yet caged (as 286)
            t."salesorderlineid",
            t."hascheckinphoto",
            t."isdestroyed",
-           t."issimrecoveryatdestruction",
+           coalesce(c."issimrecoveryatdestruction", t."issimrecoveryatdestruction"), -- its service contract's
            t."locationid",
-           t."isconveyor",
-           t."isconveyorormoreworkreq"
+           coalesce(l."isconveyor", t."isconveyor"), -- on the conveyor while its line is
+           coalesce(l."isconveyor", t."isconveyor")
+             OR coalesce(l."moreworkreqynanswerid" = (SELECT y."ynanswerid" FROM dbo."ynanswer" y WHERE y."ynanswername" = 'Yes'), false)
     FROM dbo."asset" t
+    LEFT JOIN dbo.salesorderline l ON l.salesorderlineid = t.salesorderlineid
+    LEFT JOIN dbo.servicecontract c ON c.servicecontractid = coalesce(l.servicecontractid, t.servicecontractid)
     WHERE ($1 IS NULL OR upper(t."assetserialno") = upper(btrim($1))) AND (NOT coalesce($2, false) OR t."isinstock") AND ($3 IS NULL OR t."locationid" = $3)
     ORDER BY t."assetid"
 $$;

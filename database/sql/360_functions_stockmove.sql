@@ -35,7 +35,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_stocklayerstocklocationeditor_row" LANG
     ORDER BY l.salesorderlineid
 $$;
 
--- The move itself: the line takes the cage and layer named (and the answers given), then its CalcTotals (241) puts
+-- The move itself: the line takes the cage and layer named (and the answers given) and leaves the conveyor, then its CalcTotals (241) puts
 -- the asset there (a Movement row, the cage recounted) or refuses a layer the cage lacks or a complete one.
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_StockLayerStockLocationID(INOUT SalesOrderLineID integer DEFAULT NULL,
         StockCageStockLocationName text DEFAULT NULL, StockLayerStockLocationName text DEFAULT NULL, NoOfCaps integer DEFAULT NULL,
@@ -48,7 +48,8 @@ BEGIN
     UPDATE dbo.salesorderline AS t SET stockcagestocklocationname = coalesce(nullif(btrim($2), ''), t.stockcagestocklocationname),
         stocklayerstocklocationname = coalesce(nullif(btrim($3), ''), t.stocklayerstocklocationname), noofcaps = coalesce($4, t.noofcaps),
         cleanatcheckinynanswerid = coalesce($5, t.cleanatcheckinynanswerid), repairatcheckinynanswerid = coalesce($6, t.repairatcheckinynanswerid),
-        reverserepairynanswerid = coalesce($7, t.reverserepairynanswerid), moreworkreqynanswerid = coalesce($8, t.moreworkreqynanswerid)
+        reverserepairynanswerid = coalesce($7, t.reverserepairynanswerid), moreworkreqynanswerid = coalesce($8, t.moreworkreqynanswerid),
+        isconveyor = CASE WHEN nullif(btrim($2), '') IS NOT NULL THEN false ELSE t.isconveyor END -- a line given a cage leaves the conveyor
     WHERE t.salesorderlineid = $1;
     IF NOT FOUND THEN
         RAISE EXCEPTION '*The consignment order line % does not exist', $1;
