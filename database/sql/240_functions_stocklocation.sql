@@ -447,7 +447,7 @@ RETURNS SETOF dbo."usp_getstocklocation_handlingunit_row" LANGUAGE sql STABLE AS
            t."locationid",
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
            t."parentstocklocationid",
-           t."parentstocklocationname",
+           (SELECT p."stocklocationname" FROM dbo."stocklocation" p WHERE p."stocklocationid" = t."parentstocklocationid"), -- where it stands (Batch Add stores no name)
            t."stocklocationid",
            t."stocklocationname",
            t."consignmentclientid",
