@@ -104,9 +104,15 @@ Public Class ConveyorTests
     Assert.Equal("1 9 " & CStr(contract), CStr(RunSql(_db, "SELECT AssetTypeID || ' ' || AssetStatusID || ' ' || ServiceContractID FROM dbo.Asset WHERE AssetSerialNo = @p0", serial)))
     Assert.Equal("3", checkIn.Field(Of String)("LaneNo"))
 
-    ' Record Work and Move from Conveyor puts it in a cage: Conveyor CI Movements lists the move from its lane among the user's.
+    ' Record Work and Move from Conveyor finds it (in stock, on the conveyor) and puts it in a cage: it leaves the conveyor
+    ' and Conveyor CI Movements lists the move from its lane among the user's.
+    Dim found = Function() _dal.Asset_SimpleSearch.Get(serial).Data.Rows(0)
+    Assert.Equal({True, True}, {found().Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_SimpleSearch.Fields.ISINSTOCK), found().Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_SimpleSearch.Fields.ISCONVEYORORMOREWORKREQ)})
     Dim moved = _dal.SalesOrderLine_StockLayerStockLocationID.Execute(onConveyor.Field(Of Integer)("SalesOrderLineID"), OrdersData.NewCage(_db), "1")
     Assert.True(moved.Success, moved.ErrorMessage)
+    _dal.ExpireAllCache()
+    Assert.False(found().Field(Of Boolean)(GALROREN.Common.DAL.Silos.Asset_SimpleSearch.Fields.ISCONVEYORORMOREWORKREQ))
+    Assert.DoesNotContain(serial, _dal.SalesOrderLine_ConveyorList.Get().Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")))
     Dim fromConveyor = _dal.Movement_CheckInMovedFromConveyorList.Get(True, False).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
     Assert.Equal("Lane 3", fromConveyor.Field(Of String)("FromStockLocationName"))
     Assert.DoesNotContain("Check In", _dal.ConveyorMode.Get(Nothing, True).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("ModeName")))

@@ -98,6 +98,7 @@ Public Class StockScreensTests
     Dim units = dal.StockLocation_HandlingUnitList.Get(False, locationId).Data.AsEnumerable().ToList()
     Assert.Equal({first, second}, units.Select(Function(r) r.Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.STOCKLOCATIONNAME)))
     Assert.All(units, Sub(r) Assert.Equal(rack, r.Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.PARENTSTOCKLOCATIONNAME)))
+    Assert.Equal(rack, dal.StockLocation_HandlingUnit.Get(CInt(added.ReturnValue)).Data.Rows(0).Field(Of String)(Silos.StockLocation_HandlingUnit.Fields.PARENTSTOCKLOCATIONNAME)) ' Handling Unit Details
     Assert.Equal({0, 1}, units.Select(Function(r) r.Field(Of Integer)(Silos.StockLocation_HandlingUnitList.Fields.STOCKCAGECOUNT)))
     Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), units(0).Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.ADDEDTEXT))
     Dim cageRow = dal.StockLocation_StockCageList.Get(False, locationId, HandlingUnitStockLocationName:=second, StockLocationStockLocationID:=place).Data.Rows.Cast(Of DataRow)().Single()
