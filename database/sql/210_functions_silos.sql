@@ -1352,18 +1352,6 @@ RETURNS SETOF dbo."usp_getconveyorlaneownerclient_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/ConveyorLaneOwnerClient
-CREATE FUNCTION dbo."usp_saveconveyorlaneownerclient"("conveyorlaneid" integer DEFAULT NULL, INOUT "conveyorlaneownerclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $2 IS NULL OR $2 = 0 THEN
-        INSERT INTO dbo."conveyorlaneownerclient" AS t ("conveyorlaneid", "ownerclientid") VALUES ($1, $3) RETURNING t."conveyorlaneownerclientid" INTO "usp_saveconveyorlaneownerclient"."conveyorlaneownerclientid";
-    ELSE
-        UPDATE dbo."conveyorlaneownerclient" AS t SET "conveyorlaneid" = $1, "ownerclientid" = $3 WHERE t."conveyorlaneownerclientid" = $2;
-    END IF;
-END $$;
-
--- Silos/ConveyorLaneOwnerClient
 CREATE FUNCTION dbo."usp_deleteconveyorlaneownerclient"("conveyorlaneownerclientid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column

@@ -528,13 +528,13 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcage_row" LANGUAGE sql STABLE AS $$
            t."stockcageassetstatusid",
            t."stockcagefailurecategoryid",
            t."stockcagemodelgroupid",
-           t."isallcriticalfailwithwarranty",
+           coalesce((SELECT x."isallcriticalfailwithwarranty" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"), false), -- its status's
            (SELECT x."stocklocationstatusname" FROM dbo."stocklocationstatus" x WHERE x."stocklocationstatusid" = t."stocklocationstatusid"),
            t."trafficlightid",
            t."isclosed",
            t."isempty",
            t."iscomplete",
-           t."ischeckedinservicecontractreq",
+           coalesce((SELECT x."ischeckedinservicecontractreq" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."stockcageassetstatusid"), false),
            t."isnotclosed",
            t."assettypeid",
            t."dispatchorderid",
@@ -546,7 +546,7 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcage_row" LANGUAGE sql STABLE AS $$
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
            t."stockcagereturnreasonid",
            (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."stockcagereturnreasonid"),
-           t."isgasregulator"
+           coalesce((SELECT x."isgasregulator" OR x."assettypename" = 'Gas Regulator' FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"), false) -- its asset type is (427)
     FROM dbo."stocklocation" t
     WHERE t."stocklocationtypeid" = 3
       AND ($1 IS NULL OR t."stocklocationid" = $1)
@@ -613,19 +613,24 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE A
            t."trafficlightid",
            t."filterstocklocationstatusid",
            t."assettypeid",
-           t."dayssincelastassetauditstocktake",
-           t."dayssincelastnonassetauditstocktake",
-           t."lastassetauditstocktakedate",
-           t."lastnonassetauditstocktakedate",
+           (current_date - d.lastasset)::text, -- days since its last complete stocktake with an asset audit, and without
+           (current_date - d.lastnonasset)::text,
+           d.lastasset,
+           d.lastnonasset,
            t."stockcageownerclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."stockcageownerclientid"),
            t."stockcagereturnreasonid",
            (SELECT x."returnreasonname" FROM dbo."returnreason" x WHERE x."returnreasonid" = t."stockcagereturnreasonid"),
-           t."workflowtypename",
+           (SELECT w."workflowtypename" FROM dbo."modelgroup" g JOIN dbo."workflowtype" w ON w."workflowtypeid" = g."workflowtypeid"
+            WHERE g."modelgroupid" = t."stockcagemodelgroupid"), -- its model group's
            t."isinternal",
            t."isstockcageforeignasset",
            t."isstockcagerepatriation"
     FROM dbo."stocklocation" t
+    CROSS JOIN LATERAL (SELECT max(k."stocktakedate") FILTER (WHERE k."isassetaudit") AS lastasset,
+                               max(k."stocktakedate") FILTER (WHERE NOT k."isassetaudit") AS lastnonasset
+                        FROM dbo."stocktakestocklocation" l JOIN dbo."stocktake" k ON k."stocktakeid" = l."stocktakeid"
+                        WHERE l."stocklocationid" = t."stocklocationid" AND k."iscomplete") d
     WHERE t."stocklocationtypeid" = 3 AND ($3 IS NULL OR upper(t."stocklocationname") = upper(btrim($3)))
       AND (NOT coalesce($1, false) OR t."isactive")
       AND ($2 IS NULL OR t."locationid" = $2)
@@ -639,6 +644,9 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE A
       AND ($12 IS NULL OR t."stocklocationstocklocationid" = $12)
       AND ($13 IS NULL OR t."stocklocationstatusid" = $13)
       AND ($14 IS NULL OR t."assettypeid" = $14)
+      AND ($7 IS NULL OR t."addeddatetime"::date = $7)
+      AND ($15 IS NULL OR d.lastasset >= $15) AND ($16 IS NULL OR d.lastasset <= $16)
+      AND ($17 IS NULL OR d.lastnonasset >= $17) AND ($18 IS NULL OR d.lastnonasset <= $18)
       AND ($19 IS NULL OR t."stockcageownerclientid" = $19)
       AND ($20 IS NULL OR t."stockcagereturnreasonid" = $20)
       AND (NOT coalesce($21, false) OR t."isinternal")

@@ -175,7 +175,7 @@ RETURNS SETOF dbo."usp_getpicklist_row" LANGUAGE sql STABLE AS $$
            t."pickdate",
            t."lastupdatedtext",
            t."picklistref",
-           t."subtitletext",
+           coalesce(t."subtitletext", t."picklistref"), -- the details screen names the list by its ref
            t."haspicklistitem",
            t."pickliststatusname",
            t."trafficlightid",
@@ -222,23 +222,29 @@ RETURNS SETOF dbo."usp_getpicklist_list_row" LANGUAGE sql STABLE AS $$
            t."pickliststatusname",
            t."picklistitem_handlingunitcount",
            t."picklistitem_stockcagecount",
-           t."filterhandlingunitstocklocationname",
-           t."filterstockcagestocklocationname",
+           (SELECT string_agg(dbo.stocklocation_fullname(i."itemstocklocationid"), ', ' ORDER BY i."picklistitemid") FROM dbo."picklistitem" i WHERE i."picklistid" = t."picklistid" AND i."ishandlingunit"),
+           (SELECT string_agg(dbo.stocklocation_fullname(i."itemstocklocationid"), ', ' ORDER BY i."picklistitemid") FROM dbo."picklistitem" i WHERE i."picklistid" = t."picklistid" AND i."isstockcage"),
            t."fromstocklocationid",
            dbo.stocklocation_fullname(t."fromstocklocationid"),
            t."tostocklocationid",
            dbo.stocklocation_fullname(t."tostocklocationid"),
            t."vehiclereg",
            t."filterpickliststatusid",
-           t."filterdispatchpalletstocklocationname",
+           (SELECT string_agg(dbo.stocklocation_fullname(i."itemstocklocationid"), ', ' ORDER BY i."picklistitemid") FROM dbo."picklistitem" i WHERE i."picklistid" = t."picklistid" AND i."isdispatchpallet"),
            t."picklistitem_dispatchpalletcount",
-           t."filterdeliverypalletstocklocationname",
+           (SELECT string_agg(dbo.stocklocation_fullname(i."itemstocklocationid"), ', ' ORDER BY i."picklistitemid") FROM dbo."picklistitem" i WHERE i."picklistid" = t."picklistid" AND i."isdeliverypallet"),
            t."picklistitem_deliverypalletcount"
     FROM dbo."picklist" t
     WHERE ($1 IS NULL OR t."fromlocationid" = $1)
       AND ($2 IS NULL OR t."tolocationid" = $2)
       AND ($8 IS NULL OR t."fromstocklocationid" = $8)
       AND ($9 IS NULL OR t."tostocklocationid" = $9)
+      AND ($4 IS NULL OR t."pickdate" >= $4) AND ($5 IS NULL OR t."pickdate" <= $5)
+      -- a list with the handling unit, cage, dispatch or delivery pallet named among its items
+      AND (nullif(btrim($6), '') IS NULL OR EXISTS (SELECT 1 FROM dbo."picklistitem" i WHERE i."picklistid" = t."picklistid" AND i."ishandlingunit" AND upper(dbo.stocklocation_fullname(i."itemstocklocationid")) = upper(btrim($6))))
+      AND (nullif(btrim($7), '') IS NULL OR EXISTS (SELECT 1 FROM dbo."picklistitem" i WHERE i."picklistid" = t."picklistid" AND i."isstockcage" AND upper(dbo.stocklocation_fullname(i."itemstocklocationid")) = upper(btrim($7))))
+      AND (nullif(btrim($11), '') IS NULL OR EXISTS (SELECT 1 FROM dbo."picklistitem" i WHERE i."picklistid" = t."picklistid" AND i."isdispatchpallet" AND upper(dbo.stocklocation_fullname(i."itemstocklocationid")) = upper(btrim($11))))
+      AND (nullif(btrim($12), '') IS NULL OR EXISTS (SELECT 1 FROM dbo."picklistitem" i WHERE i."picklistid" = t."picklistid" AND i."isdeliverypallet" AND upper(dbo.stocklocation_fullname(i."itemstocklocationid")) = upper(btrim($12))))
     ORDER BY t."picklistid"
 $$;
 
@@ -302,12 +308,14 @@ RETURNS SETOF dbo."usp_getstocklocation_deliverypalletcheckin_row" LANGUAGE sql 
            t."isnotcheckinphotoreq",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = coalesce(t."consignmentclientid",
                (SELECT o."consignmentclientid" FROM dbo."salesorder" o WHERE o."salesorderid" = t."salesorderid"))),
-           t."isdifferentdeliverypalletlocation",
-           t."userdefaultlocationname",
-           t."issalesordercheckedin",
-           t."hasnouserdefaultlocation",
+           -- the pallet against the user's default location (User Options), and its order's check-in (complete)
+           u."defaultlocationid" IS NOT NULL AND t."locationid" IS DISTINCT FROM u."defaultlocationid",
+           (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = u."defaultlocationid"),
+           coalesce((SELECT o."checkedintext" IS NOT NULL FROM dbo."salesorder" o WHERE o."salesorderid" = t."salesorderid"), false), -- Complete Check In (241)
+           u."defaultlocationid" IS NULL,
            t."isgasregulatorcheckin"
     FROM dbo."stocklocation" t
+    LEFT JOIN dbo."dbuser" u ON u."dbuserid" = dbo.fn_CurrentDBUserID()
     WHERE t."stocklocationtypeid" = 2 AND ($1 IS NULL OR t."stocklocationid" = $1)
       AND ($2 IS NULL OR upper(t."stocklocationname") = upper(btrim($2)))
     ORDER BY t."stocklocationid"
@@ -357,7 +365,7 @@ RETURNS SETOF dbo."usp_getstocklocationmovement_list_row" LANGUAGE sql STABLE AS
            t."tolocationid",
            coalesce(th."parentstocklocationid", t."tostocklocationstocklocationid") AS tostocklocationstocklocationid,
            t."salesorderid",
-           t."hasdropdown"
+           t."picklistid" IS NOT NULL OR t."stocktakeid" IS NOT NULL -- View Related >> offers its transfer list or stocktake
     FROM dbo."stocklocationmovement" t
     LEFT JOIN dbo."stocklocation" i ON i."stocklocationid" = t."itemstocklocationid"
     -- a move from or into a handling unit: the handling unit, and the place it stands in
@@ -386,8 +394,9 @@ RETURNS SETOF dbo."usp_getstocktakeasset_fulllist_row" LANGUAGE sql STABLE AS $$
            t."assetid",
            t."assetserialno",
            t."compositestocktakeassetid",
-           t."iscurrentuser",
-           t."isrecent",
+           t."addedbyuserinitials" = dbo.fn_CurrentUserInitials(), -- scanned by the user, and among the ten last scanned
+           t."stocktakeassetid" IN (SELECT r."stocktakeassetid" FROM dbo."stocktakeasset" r WHERE r."stocktakeid" = t."stocktakeid"
+                                    AND r."addeddatetime" IS NOT NULL ORDER BY r."addeddatetime" DESC LIMIT 10),
            t."stocktakeassetid",
            (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
            t."stocktakestocklocationid",
@@ -410,18 +419,23 @@ RETURNS SETOF dbo."usp_getstocktakeasset_fulllist_row" LANGUAGE sql STABLE AS $$
             WHERE x."servicecontractid" = coalesce(t."servicecontractid", (SELECT a."servicecontractid" FROM dbo."asset" a WHERE a."assetid" = t."assetid"))),
            t."stocklocationid",
            (SELECT x."stocklocationname" FROM dbo."stocktakestocklocation" x WHERE x."stocktakestocklocationid" = t."stocktakestocklocationid"),
-           t."dispatchorderno",
-           t."isresortedtodispatchpallet",
-           t."isexpectedindispatchpallet",
-           t."isdispatchpallet",
-           t."isnotdispatchpallet",
-           t."isnotexpectedindispatchpallet",
-           t."isnotresortedtodispatchpallet",
+           (SELECT d."dispatchorderno" FROM dbo."asset" a JOIN dbo."salesorderline" l ON l."salesorderlineid" = a."salesorderlineid"
+            JOIN dbo."dispatchorder" d ON d."dispatchorderid" = l."dispatchorderid" WHERE a."assetid" = t."assetid"), -- its asset's dispatch order
+           -- the place counted, where it was expected and where it was re-sorted to: dispatch pallets and their layers (8, 9) or not
+           coalesce(rp."stocklocationtypeid" IN (8, 9), false),
+           coalesce(ep."stocklocationtypeid" IN (8, 9), false),
+           coalesce(sp."stocklocationtypeid" IN (8, 9), false),
+           NOT coalesce(sp."stocklocationtypeid" IN (8, 9), false),
+           NOT coalesce(ep."stocklocationtypeid" IN (8, 9), false),
+           NOT coalesce(rp."stocklocationtypeid" IN (8, 9), false),
            t."expectedstocklocationid",
            t."resortstocklocationid",
-           t."tempstocklocationfullname",
+           dbo.stocklocation_fullname(t."tempstocklocationid"),
            t."tempstocklocationid"
     FROM dbo."stocktakeasset" t
+    LEFT JOIN dbo."stocklocation" sp ON sp."stocklocationid" = (SELECT x."stocklocationid" FROM dbo."stocktakestocklocation" x WHERE x."stocktakestocklocationid" = t."stocktakestocklocationid")
+    LEFT JOIN dbo."stocklocation" ep ON ep."stocklocationid" = t."expectedstocklocationid"
+    LEFT JOIN dbo."stocklocation" rp ON rp."stocklocationid" = t."resortstocklocationid"
     WHERE t.stocktakeid = $4 AND ($3 IS NULL OR t.stocktakestocklocationid = $3) AND (nullif(btrim($6), '') IS NULL OR t.stocktakestocklocationid IN (SELECT x.stocktakestocklocationid FROM dbo.stocktakestocklocation x WHERE upper(x.stocklocationname) = upper(btrim($6)))) AND ($5 IS NULL OR t.stocktakeitemstatusid = $5) AND (NOT coalesce($1, false) OR t.addedbyuserinitials = dbo.fn_CurrentUserInitials())
     ORDER BY CASE WHEN $2 THEN t.addeddatetime END DESC NULLS LAST, t."stocktakeassetid" LIMIT CASE WHEN $2 THEN 10 END
 $$;
@@ -447,7 +461,8 @@ RETURNS SETOF dbo."usp_getstocktakestocklocation_stockcagelist_row" LANGUAGE sql
            dbo.stocklocation_fullname(t."tempstockcagestocklocationid"),
            (SELECT x."locationname" FROM dbo."location" x WHERE x."locationid" = t."locationid"),
            t."parentstocklocationfullname",
-           t."foundinassetauditcount",
+           (SELECT count(*)::int FROM dbo."stocktakeasset" a WHERE a."stocktakestocklocationid" = t."stocktakestocklocationid"
+            AND a."isallfoundinassetaudit"), -- its assets found by the asset audit (245)
            t."stocklocationid"
     FROM dbo."stocktakestocklocation" t
     WHERE ($1 IS NULL OR upper(t."stocklocationname") = upper($1))
@@ -465,13 +480,14 @@ RETURNS SETOF dbo."usp_getstocklocation_stocklocationlist_row" LANGUAGE sql STAB
            t."stocklocationid",
            t."stocklocationname",
            upper(t."stocklocationname") <> 'UNKNOWN',
-           t."dayssincelaststocktake",
+           (current_date - t."laststocktakedate")::text, -- days since its last stocktake (243 writes the date)
            t."laststocktakedate",
            t."isexcludefromstorageinvoicing"
     FROM dbo."stocklocation" t
     WHERE t."stocklocationtypeid" IN (1, 5) AND (NOT coalesce($1, false) OR t."isactive")
       AND ($3 IS NULL OR upper(t."stocklocationname") = upper(btrim($3)))
       AND ($2 IS NULL OR t."locationid" = $2)
+      AND ($5 IS NULL OR t."laststocktakedate" >= $5) AND ($6 IS NULL OR t."laststocktakedate" <= $6)
     ORDER BY t."stocklocationid"
 $$;
 

@@ -310,7 +310,7 @@ RETURNS SETOF dbo."usp_getconveyorasset_list_row" LANGUAGE sql STABLE AS $$
            t."laneno",
            t."modename",
            t."shorterrormessage",
-           t."shortwarningmessage",
+           left(t."warningmessage", 50), -- as the short error message
            t."trafficlightid",
            t."uniqueidentifier"
     FROM dbo."conveyorasset" t
@@ -329,7 +329,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_conveyorlist_row" LANGUAGE sql STABLE A
            (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
            t."assettypeid", t."assettypename", t."badgeclientname", t."compositedeliverydate",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."labelclientname", t."manufacturerid", t."manufacturername",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"), t."manufacturerid", t."manufacturername",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
            t."trafficlightid", t."salesorderlineid",
            dbo.stocklocation_fullname(t."deliverypalletstocklocationid"),

@@ -332,8 +332,9 @@ RETURNS SETOF dbo."usp_getstocktakeitem_fulllist_row" LANGUAGE sql STABLE AS $$
            t."compositestocktakeitemid",
            t."dispatchpalletstocklocationid",
            t."handlingunitstocklocationid",
-           t."iscurrentuser",
-           t."isrecent",
+           t."addedbyuserinitials" = dbo.fn_CurrentUserInitials(), -- scanned by the user, and among the ten last scanned
+           t."stocktakeitemid" IN (SELECT r."stocktakeitemid" FROM dbo."stocktakeitem" r WHERE r."stocktakeid" = t."stocktakeid"
+                                   AND r."addeddatetime" IS NOT NULL ORDER BY r."addeddatetime" DESC LIMIT 10),
            t."stockcagestocklocationid",
            t."stocklocationname",
            t."stocktakeitemid",
@@ -351,11 +352,16 @@ RETURNS SETOF dbo."usp_getstocktakeitem_fulllist_row" LANGUAGE sql STABLE AS $$
            t."canbedeleted",
            t."stocktakeitemstatusid",
            t."stocktakeid",
-           t."stocklocationstocklocationname",
-           t."isallnotpending",
-           t."isallpending"
+           dbo.stocklocation_fullname(coalesce(s."stocklocationstocklocationid", s."parentstocklocationid")), -- the place the item stands in
+           NOT coalesce(p.pending, false), -- any of the Pending statuses, or none of them
+           coalesce(p.pending, false)
     FROM dbo."stocktakeitem" t
-    WHERE ($3 IS NULL OR t."stocktakestocklocationid" = $3) AND ($4 IS NULL OR t."parenthandlingunitstocklocationname" = $4) AND ($5 IS NULL OR t."stocktakeitemstatusid" = $5) AND ($6 IS NULL OR t."stocktakeid" = $6)
+    LEFT JOIN dbo."stocklocation" s ON s."stocklocationid" = coalesce(t."handlingunitstocklocationid", t."stockcagestocklocationid", t."dispatchpalletstocklocationid")
+    LEFT JOIN LATERAL (SELECT x."stocktakeitemstatusname" LIKE 'Pending%' AS pending FROM dbo."stocktakeitemstatus" x
+                       WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid") p ON true
+    WHERE ($3 IS NULL OR t."stocktakestocklocationid" = $3)
+      AND (NOT coalesce($1, false) OR t."addedbyuserinitials" = dbo.fn_CurrentUserInitials())
+      AND (NOT coalesce($7, false) OR NOT coalesce(p.pending, false)) AND (NOT coalesce($8, false) OR coalesce(p.pending, false)) AND ($4 IS NULL OR t."parenthandlingunitstocklocationname" = $4) AND ($5 IS NULL OR t."stocktakeitemstatusid" = $5) AND ($6 IS NULL OR t."stocktakeid" = $6)
     ORDER BY t."stocktakeitemid"
 $$;
 
