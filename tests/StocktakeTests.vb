@@ -83,6 +83,7 @@ Public Class StocktakeTests
     _dal.ExpireAllCache()
     Dim assets = _dal.StocktakeAsset_FullList.Get(False, False, Nothing, stocktake.ReturnValue, Nothing, cage).Data
     Assert.Equal({"Expected"}, assets.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StocktakeAsset_FullList.Fields.STOCKTAKEITEMSTATUSNAME)))
+    Assert.True(assets.Rows(0).Field(Of Boolean)(Silos.StocktakeAsset_FullList.Fields.ISCURRENTUSER)) ' scanned by this user
 
     Assert.Contains("must be complete first", Press(screen.CompleteStocktakeButton, "Yes"))
     Dim complete = OpenDialog(Of StocktakeStockLocation_StockCageComplete.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(StocktakeStockLocation_StockCageComplete.Editor.Configuration), New StocktakeStockLocation_StockCageComplete.Editor.SpawnParameters With {.StocktakeStockLocationID = line.ReturnValue}))
@@ -91,6 +92,10 @@ Public Class StocktakeTests
     Assert.Null(Press(screen.CompleteStocktakeButton, "Yes"))
     _dal.ExpireAllCache()
     Assert.True(_dal.StockTake.Get(stocktake.ReturnValue).Data.Rows(0).Field(Of Boolean)(Silos.StockTake.Fields.ISCOMPLETE))
+    ' Stock Cages lists the cage's last stocktake and the days since, and its date filter keeps to it.
+    Dim cages = Function(from As Date) _dal.StockLocation_StockCageList.Get(StockLocationName:=cage, LastNonAssetAuditStocktakeDateFrom:=from).Data.AsEnumerable().ToList()
+    Assert.Equal("0", cages(Date.Today).Single().Field(Of String)(Silos.StockLocation_StockCageList.Fields.DAYSSINCELASTNONASSETAUDITSTOCKTAKE))
+    Assert.Empty(cages(Date.Today.AddDays(1)))
   End Sub
 
   ''' <summary>Completing a stocktake's cage marks its still pending asset Missing only when "Mark Pending Assets As Missing?" is Yes.</summary>

@@ -628,7 +628,7 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagelist_row" LANGUAGE sql STABLE A
            t."isstockcagerepatriation"
     FROM dbo."stocklocation" t
     CROSS JOIN LATERAL (SELECT max(k."stocktakedate") FILTER (WHERE k."isassetaudit") AS lastasset,
-                               max(k."stocktakedate") FILTER (WHERE NOT k."isassetaudit") AS lastnonasset
+                               coalesce(max(k."stocktakedate") FILTER (WHERE NOT k."isassetaudit"), t."lastnonassetauditstocktakedate") AS lastnonasset
                         FROM dbo."stocktakestocklocation" l JOIN dbo."stocktake" k ON k."stocktakeid" = l."stocktakeid"
                         WHERE l."stocklocationid" = t."stocklocationid" AND k."iscomplete") d
     WHERE t."stocklocationtypeid" = 3 AND ($3 IS NULL OR upper(t."stocklocationname") = upper(btrim($3)))
