@@ -97,9 +97,11 @@ Public Class ConveyorTests
     Shows(green, fields.AssetCheckInResponseTextBox)
     Dim checkIn = _dal.AssetCheckIn_List.Get(Date.Today, Date.Today).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
     Assert.Equal("Success", checkIn.Field(Of String)("ConveyorStatusName"))
+    RunSql(_db, "UPDATE dbo.SalesOrderLine SET LabelClientID = @p0 WHERE AssetSerialNo = @p1", client, serial) ' its label's client
     Dim onConveyor = _dal.SalesOrderLine_ConveyorList.Get().Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
     Assert.Equal(pallet, onConveyor.Field(Of String)("DeliveryPalletStockLocationName"))
     Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("ConsignmentClientName"))
+    Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("LabelClientName"))
     Assert.Equal(1, CInt(RunSql(_db, "SELECT AssetTypeID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial)))
     Assert.Equal("1 9 " & CStr(contract), CStr(RunSql(_db, "SELECT AssetTypeID || ' ' || AssetStatusID || ' ' || ServiceContractID FROM dbo.Asset WHERE AssetSerialNo = @p0", serial)))
     Assert.Equal("3", checkIn.Field(Of String)("LaneNo"))
@@ -224,6 +226,10 @@ Public Class ConveyorTests
     fields.ConveyorLaneOwnerClientGrid.IsDirty = True
     Assert.True(binder.ConveyorLaneOwnerClientGrid_Save())
     Assert.Equal(3, CInt(RunSql(_db, "SELECT ConveyorLaneID FROM dbo.ConveyorLaneOwnerClient WHERE OwnerClientID = @p0", owner)))
+    ' the grid's Added By: who added the lane and when
+    _dal.ExpireAllCache()
+    Dim added = _dal.ConveyorLaneOwnerClient.Get().Data.AsEnumerable().Single(Function(r) r.Field(Of Integer?)("OWNERCLIENTID") = owner)
+    Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), added.Field(Of String)("ADDEDTEXT"))
   End Sub
 
   ''' <summary>The response box's traffic light, with the response as the message when it differs.</summary>

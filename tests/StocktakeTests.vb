@@ -60,6 +60,13 @@ Public Class StocktakeTests
 
     _dal.ExpireAllCache()
     Assert.Equal("Complete", _dal.PickList.Get(list.ReturnValue).Data.Rows(0).Field(Of String)(Silos.PickList.Fields.PICKLISTSTATUSNAME))
+    Assert.Equal("TL" & list.ReturnValue, _dal.PickList.Get(list.ReturnValue).Data.Rows(0).Field(Of String)(Silos.PickList.Fields.SUBTITLETEXT))
+    ' Transfer Lists keeps to the cage and dates asked, and names the list's cage
+    Dim listed = Function(name As String, from As Date) _dal.PickList_List.Get(DateFrom:=from, FilterStockCageStockLocationName:=name).Data.AsEnumerable() _
+                                                       .Where(Function(r) r.Field(Of Integer)(Silos.PickList_List.Fields.PICKLISTID) = CInt(list.ReturnValue)).ToList()
+    Assert.Equal(cage, listed(cage, Date.Today).Single().Field(Of String)(Silos.PickList_List.Fields.FILTERSTOCKCAGESTOCKLOCATIONNAME))
+    Assert.Empty(listed("C0", Date.Today))
+    Assert.Empty(listed(cage, Date.Today.AddDays(1)))
     Dim moved = _dal.StockLocation_SimpleList.Get(CInt(cage.Substring(1)), False, Nothing).Data.Rows(0)
     Assert.Equal(2, moved.Field(Of Integer)(Silos.StockLocation_SimpleList.Fields.LOCATIONID))
   End Sub

@@ -416,7 +416,7 @@ $$;
 CREATE TYPE dbo."usp_getstocklocation_deliverypalletlist_row" AS ("parentstocklocationname" text, "salesorderid" integer, "salesorderlinecount" integer, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "trafficlightid" integer, "isactive" boolean, "isnotactive" boolean, "locationid" integer, "locationname" text, "parentstocklocationid" integer, "stocklocationstatusid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_deliverypalletlist"("salesorderid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "parentstocklocationid" integer DEFAULT NULL, "stocklocationstatusid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocklocation_deliverypalletlist_row" LANGUAGE sql STABLE AS $$
-    SELECT t."parentstocklocationname",
+    SELECT (SELECT p."stocklocationname" FROM dbo."stocklocation" p WHERE p."stocklocationid" = t."parentstocklocationid"), -- where it stands
            t."salesorderid",
            (SELECT count(*)::int FROM dbo.salesorderline l WHERE l.deliverypalletstocklocationid = t.stocklocationid), -- the lines checked in from it
            t."stocklocationid",
