@@ -394,7 +394,7 @@ RETURNS SETOF dbo."usp_getstocktakeasset_fulllist_row" LANGUAGE sql STABLE AS $$
            t."assetid",
            t."assetserialno",
            t."compositestocktakeassetid",
-           t."addedbyuserinitials" = dbo.fn_CurrentUserInitials(), -- scanned by the user, and among the ten last scanned
+           coalesce(t."addedbyuserinitials" = dbo.fn_CurrentUserInitials(), false), -- scanned by the user, and among the ten last scanned
            t."stocktakeassetid" IN (SELECT r."stocktakeassetid" FROM dbo."stocktakeasset" r WHERE r."stocktakeid" = t."stocktakeid"
                                     AND r."addeddatetime" IS NOT NULL ORDER BY r."addeddatetime" DESC LIMIT 10),
            t."stocktakeassetid",

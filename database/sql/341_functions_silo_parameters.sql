@@ -332,7 +332,7 @@ RETURNS SETOF dbo."usp_getstocktakeitem_fulllist_row" LANGUAGE sql STABLE AS $$
            t."compositestocktakeitemid",
            t."dispatchpalletstocklocationid",
            t."handlingunitstocklocationid",
-           t."addedbyuserinitials" = dbo.fn_CurrentUserInitials(), -- scanned by the user, and among the ten last scanned
+           coalesce(t."addedbyuserinitials" = dbo.fn_CurrentUserInitials(), false), -- scanned by the user, and among the ten last scanned
            t."stocktakeitemid" IN (SELECT r."stocktakeitemid" FROM dbo."stocktakeitem" r WHERE r."stocktakeid" = t."stocktakeid"
                                    AND r."addeddatetime" IS NOT NULL ORDER BY r."addeddatetime" DESC LIMIT 10),
            t."stockcagestocklocationid",
@@ -356,13 +356,15 @@ RETURNS SETOF dbo."usp_getstocktakeitem_fulllist_row" LANGUAGE sql STABLE AS $$
            NOT coalesce(p.pending, false), -- any of the Pending statuses, or none of them
            coalesce(p.pending, false)
     FROM dbo."stocktakeitem" t
-    LEFT JOIN dbo."stocklocation" s ON s."stocklocationid" = coalesce(t."handlingunitstocklocationid", t."stockcagestocklocationid", t."dispatchpalletstocklocationid")
+    LEFT JOIN dbo."stocklocation" s ON s."stocklocationid" = coalesce(t."handlingunitstocklocationid", t."stockcagestocklocationid", t."dispatchpalletstocklocationid",
+        (SELECT x."stocklocationid" FROM dbo."stocklocation" x WHERE upper(x."stocklocationname") = upper(t."stocklocationname")
+         AND x."stocklocationtypeid" IN (2, 3, 7, 8) ORDER BY x."stocklocationid" DESC LIMIT 1)) -- the item, else by its name
     LEFT JOIN LATERAL (SELECT x."stocktakeitemstatusname" LIKE 'Pending%' AS pending FROM dbo."stocktakeitemstatus" x
                        WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid") p ON true
     WHERE ($3 IS NULL OR t."stocktakestocklocationid" = $3)
-      AND (NOT coalesce($1, false) OR t."addedbyuserinitials" = dbo.fn_CurrentUserInitials())
-      AND (NOT coalesce($7, false) OR NOT coalesce(p.pending, false)) AND (NOT coalesce($8, false) OR coalesce(p.pending, false)) AND ($4 IS NULL OR t."parenthandlingunitstocklocationname" = $4) AND ($5 IS NULL OR t."stocktakeitemstatusid" = $5) AND ($6 IS NULL OR t."stocktakeid" = $6)
-    ORDER BY t."stocktakeitemid"
+      AND (NOT coalesce($1, false) OR t."addedbyuserinitials" = dbo.fn_CurrentUserInitials()) -- the pending flags: the Silo filters them
+      AND ($4 IS NULL OR t."parenthandlingunitstocklocationname" = $4) AND ($5 IS NULL OR t."stocktakeitemstatusid" = $5) AND ($6 IS NULL OR t."stocktakeid" = $6)
+    ORDER BY CASE WHEN $2 THEN t."addeddatetime" END DESC NULLS LAST, t."stocktakeitemid" LIMIT CASE WHEN $2 THEN 10 END
 $$;
 
 -- Silos/YNAnswer_YesNo
