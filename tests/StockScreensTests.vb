@@ -163,7 +163,9 @@ Public Class StockScreensTests
     dal.ExpireAllCache()
     Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), dal.NominalCode.Get().Data.AsEnumerable().Single(Function(r) r.Field(Of Integer)(Silos.NominalCode.Fields.NOMINALCODEID) = code).Field(Of String)(Silos.NominalCode.Fields.LASTUPDATEDTEXT))
     Assert.Equal({1, 2}, dal.ServiceItem_List.Get(contract).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(Silos.ServiceItem_List.Fields.SORTORDER)))
-    Assert.Equal(rack, dal.StocktakeItem_FullList.Get(StocktakeID:=stocktake).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)(Silos.StocktakeItem_FullList.Fields.EXPECTEDSTOCKLOCATIONSTOCKLOCATIONFULLNAME))
+    Dim item = dal.StocktakeItem_FullList.Get(StocktakeID:=stocktake).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({rack, rack}, {item.Field(Of String)(Silos.StocktakeItem_FullList.Fields.EXPECTEDSTOCKLOCATIONSTOCKLOCATIONFULLNAME), item.Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME)})
+    Assert.Single(dal.StocktakeItem_FullList.Get(StocktakeID:=stocktake, IsAllPending:=True).Data.Rows) ' Pending Only: the cage is pending
     Dim onConveyor = dal.SalesOrderLine_ConveyorList.Get(AssetSerialNo:="CNV-" & tag).Data.Rows(0)
     Assert.Equal("Checked In Service Contract Req", onConveyor.Field(Of String)(Silos.SalesOrderLine_ConveyorList.Fields.ASSETSTATUSNAME))
     Assert.Equal(Date.Today, onConveyor.Field(Of Date)(Silos.SalesOrderLine_ConveyorList.Fields.COMPOSITEDELIVERYDATE))
