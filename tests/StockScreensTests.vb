@@ -166,6 +166,13 @@ Public Class StockScreensTests
     Dim item = dal.StocktakeItem_FullList.Get(StocktakeID:=stocktake).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal({rack, rack}, {item.Field(Of String)(Silos.StocktakeItem_FullList.Fields.EXPECTEDSTOCKLOCATIONSTOCKLOCATIONFULLNAME), item.Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME)})
     Assert.Single(dal.StocktakeItem_FullList.Get(StocktakeID:=stocktake, IsAllPending:=True).Data.Rows) ' Pending Only: the cage is pending
+    ' once the place's stocktake is complete, Stock Locations shows the days since it and keeps to its date filter
+    Assert.True(dal.StocktakeStockLocation_Complete.Execute(CInt(RunSql(_db, "SELECT StocktakeStockLocationID FROM dbo.StocktakeStockLocation WHERE StocktakeID = @p0", stocktake)), 5).Success)
+    Assert.True(dal.Stocktake_Complete.Execute(stocktake).Success)
+    dal.ExpireAllCache()
+    Dim places = Function(from As Date) dal.StockLocation_StockLocationList.Get(False, locationId, Nothing, False, from, Nothing).Data.AsEnumerable().ToList()
+    Assert.Equal("0", places(Date.Today).Single().Field(Of String)(Silos.StockLocation_StockLocationList.Fields.DAYSSINCELASTSTOCKTAKE))
+    Assert.Empty(places(Date.Today.AddDays(1)))
     Dim onConveyor = dal.SalesOrderLine_ConveyorList.Get(AssetSerialNo:="CNV-" & tag).Data.Rows(0)
     Assert.Equal("Checked In Service Contract Req", onConveyor.Field(Of String)(Silos.SalesOrderLine_ConveyorList.Fields.ASSETSTATUSNAME))
     Assert.Equal(Date.Today, onConveyor.Field(Of Date)(Silos.SalesOrderLine_ConveyorList.Fields.COMPOSITEDELIVERYDATE))
