@@ -98,6 +98,7 @@ Public Class StockScreensTests
     Dim units = dal.StockLocation_HandlingUnitList.Get(False, locationId).Data.AsEnumerable().ToList()
     Assert.Equal({first, second}, units.Select(Function(r) r.Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.STOCKLOCATIONNAME)))
     Assert.All(units, Sub(r) Assert.Equal(rack, r.Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.PARENTSTOCKLOCATIONNAME)))
+    Assert.Equal(rack, dal.StockLocation_HandlingUnit.Get(CInt(added.ReturnValue)).Data.Rows(0).Field(Of String)(Silos.StockLocation_HandlingUnit.Fields.PARENTSTOCKLOCATIONNAME)) ' Handling Unit Details
     Assert.Equal({0, 1}, units.Select(Function(r) r.Field(Of Integer)(Silos.StockLocation_HandlingUnitList.Fields.STOCKCAGECOUNT)))
     Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), units(0).Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.ADDEDTEXT))
     Dim cageRow = dal.StockLocation_StockCageList.Get(False, locationId, HandlingUnitStockLocationName:=second, StockLocationStockLocationID:=place).Data.Rows.Cast(Of DataRow)().Single()
@@ -162,7 +163,16 @@ Public Class StockScreensTests
     dal.ExpireAllCache()
     Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), dal.NominalCode.Get().Data.AsEnumerable().Single(Function(r) r.Field(Of Integer)(Silos.NominalCode.Fields.NOMINALCODEID) = code).Field(Of String)(Silos.NominalCode.Fields.LASTUPDATEDTEXT))
     Assert.Equal({1, 2}, dal.ServiceItem_List.Get(contract).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(Silos.ServiceItem_List.Fields.SORTORDER)))
-    Assert.Equal(rack, dal.StocktakeItem_FullList.Get(StocktakeID:=stocktake).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)(Silos.StocktakeItem_FullList.Fields.EXPECTEDSTOCKLOCATIONSTOCKLOCATIONFULLNAME))
+    Dim item = dal.StocktakeItem_FullList.Get(StocktakeID:=stocktake).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({rack, rack}, {item.Field(Of String)(Silos.StocktakeItem_FullList.Fields.EXPECTEDSTOCKLOCATIONSTOCKLOCATIONFULLNAME), item.Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKLOCATIONSTOCKLOCATIONNAME)})
+    Assert.Single(dal.StocktakeItem_FullList.Get(StocktakeID:=stocktake, IsAllPending:=True).Data.Rows) ' Pending Only: the cage is pending
+    ' once the place's stocktake is complete, Stock Locations shows the days since it and keeps to its date filter
+    Assert.True(dal.StocktakeStockLocation_Complete.Execute(CInt(RunSql(_db, "SELECT StocktakeStockLocationID FROM dbo.StocktakeStockLocation WHERE StocktakeID = @p0", stocktake)), 5).Success)
+    Assert.True(dal.Stocktake_Complete.Execute(stocktake).Success)
+    dal.ExpireAllCache()
+    Dim places = Function(from As Date) dal.StockLocation_StockLocationList.Get(False, locationId, Nothing, False, from, Nothing).Data.AsEnumerable().ToList()
+    Assert.Equal("0", places(Date.Today).Single().Field(Of String)(Silos.StockLocation_StockLocationList.Fields.DAYSSINCELASTSTOCKTAKE))
+    Assert.Empty(places(Date.Today.AddDays(1)))
     Dim onConveyor = dal.SalesOrderLine_ConveyorList.Get(AssetSerialNo:="CNV-" & tag).Data.Rows(0)
     Assert.Equal("Checked In Service Contract Req", onConveyor.Field(Of String)(Silos.SalesOrderLine_ConveyorList.Fields.ASSETSTATUSNAME))
     Assert.Equal(Date.Today, onConveyor.Field(Of Date)(Silos.SalesOrderLine_ConveyorList.Fields.COMPOSITEDELIVERYDATE))

@@ -60,6 +60,13 @@ Public Class StocktakeTests
 
     _dal.ExpireAllCache()
     Assert.Equal("Complete", _dal.PickList.Get(list.ReturnValue).Data.Rows(0).Field(Of String)(Silos.PickList.Fields.PICKLISTSTATUSNAME))
+    Assert.Equal("TL" & list.ReturnValue, _dal.PickList.Get(list.ReturnValue).Data.Rows(0).Field(Of String)(Silos.PickList.Fields.SUBTITLETEXT))
+    ' Transfer Lists keeps to the cage and dates asked, and names the list's cage
+    Dim listed = Function(name As String, from As Date) _dal.PickList_List.Get(DateFrom:=from, FilterStockCageStockLocationName:=name).Data.AsEnumerable() _
+                                                       .Where(Function(r) r.Field(Of Integer)(Silos.PickList_List.Fields.PICKLISTID) = CInt(list.ReturnValue)).ToList()
+    Assert.Equal(cage, listed(cage, Date.Today).Single().Field(Of String)(Silos.PickList_List.Fields.FILTERSTOCKCAGESTOCKLOCATIONNAME))
+    Assert.Empty(listed("C0", Date.Today))
+    Assert.Empty(listed(cage, Date.Today.AddDays(1)))
     Dim moved = _dal.StockLocation_SimpleList.Get(CInt(cage.Substring(1)), False, Nothing).Data.Rows(0)
     Assert.Equal(2, moved.Field(Of Integer)(Silos.StockLocation_SimpleList.Fields.LOCATIONID))
   End Sub
@@ -83,6 +90,7 @@ Public Class StocktakeTests
     _dal.ExpireAllCache()
     Dim assets = _dal.StocktakeAsset_FullList.Get(False, False, Nothing, stocktake.ReturnValue, Nothing, cage).Data
     Assert.Equal({"Expected"}, assets.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StocktakeAsset_FullList.Fields.STOCKTAKEITEMSTATUSNAME)))
+    Assert.True(assets.Rows(0).Field(Of Boolean)(Silos.StocktakeAsset_FullList.Fields.ISCURRENTUSER)) ' scanned by this user
 
     Assert.Contains("must be complete first", Press(screen.CompleteStocktakeButton, "Yes"))
     Dim complete = OpenDialog(Of StocktakeStockLocation_StockCageComplete.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(StocktakeStockLocation_StockCageComplete.Editor.Configuration), New StocktakeStockLocation_StockCageComplete.Editor.SpawnParameters With {.StocktakeStockLocationID = line.ReturnValue}))
@@ -91,6 +99,10 @@ Public Class StocktakeTests
     Assert.Null(Press(screen.CompleteStocktakeButton, "Yes"))
     _dal.ExpireAllCache()
     Assert.True(_dal.StockTake.Get(stocktake.ReturnValue).Data.Rows(0).Field(Of Boolean)(Silos.StockTake.Fields.ISCOMPLETE))
+    ' Stock Cages lists the cage's last stocktake and the days since, and its date filter keeps to it.
+    Dim cages = Function(from As Date) _dal.StockLocation_StockCageList.Get(StockLocationName:=cage, LastNonAssetAuditStocktakeDateFrom:=from).Data.AsEnumerable().ToList()
+    Assert.Equal("0", cages(Date.Today).Single().Field(Of String)(Silos.StockLocation_StockCageList.Fields.DAYSSINCELASTNONASSETAUDITSTOCKTAKE))
+    Assert.Empty(cages(Date.Today.AddDays(1)))
   End Sub
 
   ''' <summary>Completing a stocktake's cage marks its still pending asset Missing only when "Mark Pending Assets As Missing?" is Yes.</summary>
