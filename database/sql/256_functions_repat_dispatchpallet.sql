@@ -41,7 +41,7 @@ BEGIN
         clientinvoicegroupid = $8, clientinvoicegrouptypeid = $9,
         compositerepatassetdecisionid = $5, compositerepatassetdecisiondate = current_date,
         compositerepatassetdecisionbyuid = dbo.CurrentDBUserID(), iscompositelastrepatassetdecision = true,
-        compositerepatassetdecisiontext = (SELECT d.repatassetdecisionname FROM dbo.repatassetdecision d WHERE d.repatassetdecisionid = $5),
+        compositerepatassetdecisiontext = dbo.SavedByText(), -- Repat Decision By: who decided and when
         -- Dispatch Required (1) and Destruction Approved (2) give their repat status; a Transfer (3) leaves repatriation
         repatassetstatusid = CASE $5 WHEN 1 THEN 11 WHEN 2 THEN 9 WHEN 3 THEN NULL ELSE l.repatassetstatusid END
     WHERE l.salesorderlineid = $6 OR ($6 IS NULL AND dbo.RepatAsset_IsInDecision(l, $1, $2, $3, $4, $10)); -- Apply All: the filters' lines
