@@ -136,6 +136,10 @@ Public Class ForeignAssetTests
     RunSql(_db, "INSERT INTO dbo.ClientAsset (AssetSerialNo, ClientID) VALUES ('LIB1-' || @p1, @p0), ('LIB2-' || @p1, @p0)", owner, tag)
     Dim orderId = CheckInOrder(_db, dal, client, Nothing, Nothing, "LIB1-" & tag, "LIB2-" & tag, "NEW-" & tag)
     Assert.Equal("4,4,2", RunSql(_db, "SELECT string_agg(AssetMatchTypeID::text, ',' ORDER BY AssetSerialNo) FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0", orderId))
+    ' the lists' serial numbers are the asset's (check-in records them there)
+    RunSql(_db, "UPDATE dbo.Asset SET ManufacturerSerialNo = 'M-' || AssetSerialNo, ModuleSerialNo = 'D-' || AssetSerialNo WHERE AssetSerialNo LIKE 'LIB_-' || @p0", tag)
+    Dim pending = dal.SalesOrderLine_ForeignAssetPendingList.Get(AssetSerialNo:="LIB2-" & tag).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal("M-LIB2-" & tag, pending.Field(Of String)("MANUFACTURERSERIALNO"))
     RunSql(_db, "UPDATE dbo.SalesOrderLine SET AssetTypeID = 1 WHERE SalesOrderID = @p0", orderId)
     RunSql(_db, "INSERT INTO dbo.ForeignAssetActionImport (""ConsignmentClientID"", ""RowNo"", ""AssetSerialNo"", ""ActionText"") VALUES (@p0, 1, 'LIB1-' || @p1, 'Return'), (@p0, 2, 'LIB2-' || @p1, 'Keep')", client, tag)
     Assert.True(dal.ForeignAssetActionImport_Validate.Execute(client).Success)
@@ -147,6 +151,7 @@ Public Class ForeignAssetTests
     Dim other = dal.SalesOrderLine_ForeignAssetDecisionInProgressList.Get(Nothing, 1, client, Nothing, Nothing).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal("LIB1-" & tag, other.Field(Of String)("ASSETSERIALNO"))
     Assert.True(dal.SalesOrderLine_ForeignAssetDecision.Execute(ForeignAssetDecisionID:=2, SalesOrderLineID:=other.Field(Of Integer)("SALESORDERLINEID"), SuggestedOwnerClientID:=owner).Success)
+    Assert.Equal("D-LIB2-" & tag, dal.SalesOrderLine_ForeignAssetConfirmedList.Get(AssetSerialNo:="LIB2-" & tag).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("MODULESERIALNO"))
     Assert.Equal($"11//1/{owner},10/5//", RunSql(_db, "SELECT string_agg(concat_ws('/', AssetMatchTypeID, coalesce(ForeignAssetStatusID::text, ''), coalesce(RepatAssetStatusID::text, ''), coalesce(CompositeOwnerClientID::text, '')), ',' ORDER BY AssetSerialNo) FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0 AND AssetSerialNo LIKE 'LIB%'", orderId))
 
     Assert.Equal(2, dal.SalesOrderLine_ForeignAssetDecisionReviewList.Get(ConsignmentClientID:=client).Data.Rows.Count)
@@ -155,6 +160,16 @@ Public Class ForeignAssetTests
     Assert.Equal({"Consignment Email Not Sent", "Consignment Email Sent", "Consignment Import In Progress", "Consignment Decision In Progress"}, statuses(True))
     Assert.Equal("Originator Email Not Sent", statuses(False).First())
     Assert.Equal("LIB2-" & tag, dal.SalesOrderLine_ForeignAssetDecisionReviewList.Get(ConsignmentClientID:=client, ForeignAssetDecisionID:=3).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
+
+    ' the consignment client's recipients: its foreign asset contacts, and Data Admin's CC address (internal) unless external only
+    Assert.True(dal.Contact.Save(Nothing, client, Nothing, Nothing, "fa@example.com", Nothing, "Fa", True, False, "Rec", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, True, False, False, False).Success)
+    RunSql(_db, "UPDATE dbo.Config SET ForeignAssetCCEmailAddress = 'fa-cc@example.com'")
+    Try
+      Dim recipients = Function(external As Boolean) String.Join(",", dal.ForeignAsset_ConsignmentRecipientList.Get(client, external).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("EMAILADDRESS")))
+      Assert.Equal({"fa@example.com,fa-cc@example.com", "fa@example.com"}, {recipients(False), recipients(True)})
+    Finally
+      RunSql(_db, "UPDATE dbo.Config SET ForeignAssetCCEmailAddress = NULL")
+    End Try
   End Sub
 
   ''' <summary>
@@ -177,7 +192,8 @@ Public Class ForeignAssetTests
     Dim place = "P" & serial
     RunSql(_db, "SELECT dbo.usp_SaveStockLocation_StockLocation(true, 1, NULL, @p0)", place)
     Dim cage = "C" & CInt(RunSql(_db, "SELECT dbo.usp_ProcessStockLocation_AddStockCage(layercount => 1, parentstocklocationname => @p0)", place))
-    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=orderId, AssetSerialNo:=serial, SalesOrderLineID:=lineId, ServiceContractID:=contract, AssetTypeID:=1, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=orderId, AssetSerialNo:=serial, SalesOrderLineID:=lineId, ServiceContractID:=contract, AssetTypeID:=1, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1",
+                                                   BadgeClientID:=owner, LabelClientID:=client, ModuleSerialNo:="D" & serial, ManufacturerSerialNo:="M" & serial).Success)
     Dim plainOrder = CheckInOrder(_db, dal, client, Nothing, Nothing, "PLN-" & serial)
     For Each id In {orderId, plainOrder}
       Assert.True(dal.SalesOrder_CalcTotals.Execute(id, Nothing, Nothing, Nothing, False, Nothing).Success)
@@ -186,6 +202,13 @@ Public Class ForeignAssetTests
     Assert.Equal(0, dal.SalesOrderLine_RepatList.Get(CompositeOwnerClientID:=client).Data.Rows.Count)
     Dim breakdown = dal.SalesOrderLine_RepatList.Get(CompositeOwnerClientID:=owner).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal({serial, place, cage & " - L1"}, {breakdown.Field(Of String)("ASSETSERIALNO"), breakdown.Field(Of String)("STOCKLOCATIONSTOCKLOCATIONNAME"), breakdown.Field(Of String)("STOCKLOCATIONNAME")})
+    ' its badge, label and serial numbers, on the breakdown and on the order's lines tab (whose row menu opens the asset)
+    Dim names = {"BADGECLIENTNAME", "LABELCLIENTNAME", "MODULESERIALNO", "MANUFACTURERSERIALNO"}
+    Dim expected = {CStr(RunSql(_db, "SELECT ClientName FROM dbo.Client WHERE ClientID = @p0", owner)), CStr(RunSql(_db, "SELECT ClientName FROM dbo.Client WHERE ClientID = @p0", client)), "D" & serial, "M" & serial}
+    Assert.Equal(expected, names.Select(Function(c) breakdown.Field(Of String)(c)))
+    Dim orderLine = dal.SalesOrderLine_List.Get(orderId).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal(expected, names.Select(Function(c) orderLine.Field(Of String)(c)))
+    Assert.True(orderLine.Field(Of Boolean)("HASDROPDOWN"))
     Dim ownerContract = CInt(RunSql(_db, "INSERT INTO dbo.ServiceContract (ServiceContractName, ClientID, AssetTypeID, IsActive, IsConfirmed, IsDefault) VALUES ('Owned', @p0, 1, true, true, true) RETURNING ServiceContractID", owner))
     Assert.True(dal.Contact.Save(Nothing, owner, Nothing, Nothing, "own@example.com", Nothing, "Own", True, False, "Er", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, True, False, False).Success)
 
@@ -195,6 +218,9 @@ Public Class ForeignAssetTests
     RunSql(_db, "INSERT INTO dbo.RepatAssetActionImport (""RepatAssetActionID"", ""RowNo"", ""AssetSerialNo"") VALUES (@p0, 1, @p1)", action.ReturnValue, serial)
     Assert.True(dal.RepatAssetActionImport_Validate.Execute(action.ReturnValue).Success)
     Assert.True(dal.RepatAssetAction_Commit.Execute(action.ReturnValue).Success)
+    ' Repat Asset Imports' Added Date filter: the day it was added
+    Dim addedOn = Function(day As Date) dal.RepatAssetAction_List.Get(owner, day).Data.Rows.Count
+    Assert.Equal({1, 0}, {addedOn(Date.Today), addedOn(Date.Today.AddDays(-1))})
 
     Dim inDecision = dal.SalesOrderLine_RepatAssetDecisionInProgressList.Get(ClientID:=owner).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal({serial, CStr(ownerContract)}, {inDecision.Field(Of String)("ASSETSERIALNO"), CStr(inDecision.Field(Of Integer?)("SERVICECONTRACTID"))})
@@ -203,6 +229,10 @@ Public Class ForeignAssetTests
     ' Repat Decision Review and the action's lines
     Dim reviewed = Function(decision As Integer?, isLast As Boolean) dal.SalesOrderLine_RepatAssetDecisionReviewList.Get(OwnerClientID:=owner, CompositeRepatAssetDecisionID:=decision, IsCompositeLastRepatAssetDecision:=isLast).Data.Rows.Count
     Assert.Equal({1, 1, 0}, {reviewed(Nothing, True), reviewed(CInt(Constants.Enums.RepatAssetDecision.DestructionApproved), False), reviewed(CInt(Constants.Enums.RepatAssetDecision.DispatchRequired), False)})
+    ' its "Repat Decision By" (grid and Excel): who decided and when, not the decision
+    Dim decidedBy = dal.SalesOrderLine_RepatAssetDecisionReviewList.Get(OwnerClientID:=owner, IsCompositeLastRepatAssetDecision:=True).Data.Rows(0).Field(Of String)("COMPOSITEREPATASSETDECISIONTEXT")
+    Assert.Contains(Date.Now.ToString("dd/MM/yyyy"), decidedBy)
+    Assert.DoesNotContain("Destruction", decidedBy)
     Assert.Equal(serial, dal.SalesOrderLine_RepatAssetActionList.Get(CInt(action.ReturnValue)).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
     Assert.Empty(dal.SalesOrderLine_RepatAssetActionList.Get(CInt(action.ReturnValue) + 1000).Data.Rows.Cast(Of DataRow)())
     Dim fileRef = CInt(dal.FileRef.Save("0", ".pdf", "Claim", Nothing, Constants.Enums.FileSubType.RepatAssetAction, Nothing, 0D, Nothing).ReturnValue)
@@ -217,9 +247,30 @@ Public Class ForeignAssetTests
     dal.ExpireAllCache()
     Assert.True(dal.SalesOrderLine_RepatSummaryList.Get(owner, False, False).Data.Rows(0).Field(Of Boolean)("HASDISPATCHANDDESTRUCTION"))
 
-    ' The undo import's rows as ExcelImport_UndoRepatAssetAction bulk-copies them; Confirm commits them.
-    RunSql(_db, "INSERT INTO dbo.UndoRepatAssetActionImport (""RowNo"", ""AssetSerialNo"", ""OwnerClientID"") VALUES (1, @p0, @p1)", serial, owner)
+    ' The undo import's rows as ExcelImport_UndoRepatAssetAction reads and bulk-copies them (the valid rows by their
+    ' sheet row); Confirm commits them.
+    Dim workbook = Path.Combine(Path.GetTempPath(), $"undo-{serial}.xlsx")
+    Using package As New ExcelPackage(New FileInfo(workbook))
+      Dim sheet = package.Workbook.Worksheets.Add("Undo")
+      sheet.Cells(1, 1).Value = "Serial No"
+      sheet.Cells(2, 1).Value = serial
+      package.Save()
+    End Using
+    Dim model As New ImportFileModel(workbook, Nothing, False, 1, 2)
+    model.AddColumn("RowNo", Nothing, GetType(Integer), Nothing, False)
+    model.AddColumn("AssetSerialNo", "Serial No", GetType(String), 25, False)
+    model.AddColumn("IsValid", Nothing, GetType(Boolean), Nothing, False)
+    model.AddColumn("ErrorMessage", Nothing, GetType(String), Nothing, False)
+    Dim helper As New ExcelImportHelper(model)
+    Assert.True(helper.Import(Function(n, row) New SaveRowResult(Nothing, True)).IsSuccess)
+    helper.ImportData.Columns.Add("OwnerClientID", GetType(Integer))
+    For Each row As DataRow In helper.ImportData.Rows
+      row.SetField(Of Integer?)("OwnerClientID", owner)
+    Next
+    Assert.True(helper.SQLBulkCopy("UndoRepatAssetActionImport", Nothing).IsSuccess)
+    IO.File.Delete(workbook)
     Assert.True(dal.UndoRepatAssetActionImport_Validate.Execute(owner).Success)
+    Assert.Equal(2, dal.UndoRepatAssetAction_ValidImport.Get(owner).Data.Rows.Cast(Of DataRow)().Single().Field(Of Integer?)("ROWNO"))
     Assert.True(dal.UndoRepatAssetAction_Commit.Execute(owner).Success)
     Assert.Equal("1/", RunSql(_db, "SELECT RepatAssetStatusID || '/' || coalesce(OwnerClientID::text, '') FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId))
     ' Marked sent as Email All Suggested marks it, so that job's runs in other tests (SchedulerTests) find no line of this owner.
@@ -256,6 +307,10 @@ Public Class ForeignAssetTests
     list = dal.SalesOrderLine_QuarantineList.Get(client)
     Assert.Equal(1, list.Data.Rows(0).Field(Of Integer)(Silos.SalesOrderLine_QuarantineList.Fields.QUARANTINEADDPENDINGTRANSFERCOUNT))
     Assert.Equal(CInt(saved.ReturnValue), list.Data.Rows(0).Field(Of Integer?)(Silos.SalesOrderLine_QuarantineList.Fields.QUARANTINEADDSALESORDERID))
+    ' the line's own order shows the order it is transferred to (its row menu opens it)
+    Dim line = dal.SalesOrderLine_List.Get(CInt(RunSql(_db, "SELECT SalesOrderID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", "Q-" & tag))).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({CStr(saved.ReturnValue), CStr(RunSql(_db, "SELECT SalesOrderNo FROM dbo.SalesOrder WHERE SalesOrderID = @p0", CInt(saved.ReturnValue)))},
+                 {CStr(line.Field(Of Integer?)("TRANSFERTOSALESORDERID")), line.Field(Of String)("TRANSFERTOSALESORDERNO")})
   End Sub
 
 End Class

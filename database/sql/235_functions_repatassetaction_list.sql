@@ -1,7 +1,6 @@
 -- Repat asset imports (Silos/RepatAssetAction_List, screen RepatAssetAction.List), written by hand because the
--- Silo sends three filters: the owner client and the import status, each left out when NULL, and AddedDate,
--- taken but not applied (the import keeps only its added text, no date). 210_functions_silos.sql leaves this
--- procedure to this file.
+-- Silo sends three filters, each left out when NULL: the owner client, the import status and AddedDate, the day of
+-- the import's added text (383: when it was added). 210_functions_silos.sql leaves this procedure to this file.
 
 CREATE TYPE dbo."usp_getrepatassetaction_list_row" AS ("ownerclientid" integer, "ownerclientname" text, "repatassetactionid" integer, "addedtext" text, "importstatusname" text, "trafficlightid" integer, "shortactiontext" text, "importstatusid" integer);
 CREATE FUNCTION dbo.usp_GetRepatAssetAction_List(OwnerClientID integer DEFAULT NULL, AddedDate date DEFAULT NULL,
@@ -17,6 +16,7 @@ RETURNS SETOF dbo."usp_getrepatassetaction_list_row" LANGUAGE sql STABLE AS $$
            t."importstatusid"
     FROM dbo."repatassetaction" t
     WHERE ($1 IS NULL OR t."ownerclientid" = $1)
+      AND ($2 IS NULL OR substring(t."addedtext" from '\d\d/\d\d/\d{4}') = to_char($2, 'DD/MM/YYYY'))
       AND ($3 IS NULL OR t."importstatusid" = $3)
     ORDER BY t."repatassetactionid"
 $$;

@@ -89,11 +89,11 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendinglist_row" LANGUAGE s
            (SELECT c.clientname FROM dbo.client c WHERE c.clientid = l.labelclientid),
            (SELECT x.locationname FROM dbo.location x WHERE x.locationid = l.locationid),
            (SELECT m.manufacturername FROM dbo.manufacturer m WHERE m.manufacturerid = l.manufacturerid),
-           l.manufacturerserialno, l.manufactureyear, l.moduleserialno,
+           coalesce(l.manufacturerserialno, a.manufacturerserialno), l.manufactureyear, l.moduleserialno,
            (SELECT c.clientname FROM dbo.client c WHERE c.clientid = dbo.ForeignAsset_OwnerClientID(l)),
            l.salesorderlineid, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid),
            l.assetid, l.assettypeid, l.consignmentclientid, coalesce(l.foreignassetstatusid, 1), l.locationid, l.salesorderid, l.trafficlightid
-    FROM dbo.salesorderline l
+    FROM dbo.salesorderline l LEFT JOIN dbo.asset a ON a.assetid = l.assetid -- its serial numbers are its asset's
     WHERE dbo.ForeignAsset_State(l) = 'P'
       AND ($1 IS NULL OR upper(l.assetserialno) = upper($1)) AND ($2 IS NULL OR l.assettypeid = $2)
       AND ($3 IS NULL OR l.consignmentclientid = $3) AND ($4 IS NULL OR l.locationid = $4)
@@ -133,14 +133,20 @@ RETURNS void LANGUAGE sql AS $$
     WHERE l.salesorderlineid = $1 AND coalesce(l.foreignassetstatusid, 5) <= 6;
 $$;
 
--- The active foreign asset notification contacts of a client.
+-- The active foreign asset notification contacts of a client (external), and the Config.ForeignAssetCCEmailAddress
+-- copy (internal), as the repat recipient lists (322) give theirs; IsExternal (the external only) is applied by the
+-- Silo (ApplyLinq), which keeps the full list for both.
 CREATE TYPE dbo."usp_getforeignasset_consignmentrecipientlist_row" AS ("consignmentclientid" integer, "displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "isexternal" boolean);
 CREATE FUNCTION dbo.usp_GetForeignAsset_ConsignmentRecipientList(ConsignmentClientID integer DEFAULT NULL, IsExternal boolean DEFAULT NULL)
 RETURNS SETOF dbo."usp_getforeignasset_consignmentrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT c.clientid, coalesce(c.contactname, btrim(concat(c.firstname, ' ', c.lastname))), c.emailaddress, false, coalesce(c.iscc, false), true
-    FROM dbo.contact c
-    WHERE c.clientid = $1 AND coalesce(c.isactive, true) AND c.isforeignassetrecipient AND nullif(btrim(c.emailaddress), '') IS NOT NULL
-    ORDER BY c.contactid
+    SELECT r.* FROM (
+        SELECT c.clientid, coalesce(c.contactname, btrim(concat(c.firstname, ' ', c.lastname))), c.emailaddress, false, coalesce(c.iscc, false), true
+        FROM dbo.contact c
+        WHERE c.clientid = $1 AND coalesce(c.isactive, true) AND c.isforeignassetrecipient AND nullif(btrim(c.emailaddress), '') IS NOT NULL
+        ORDER BY c.contactid) r
+    UNION ALL
+    SELECT $1, f.foreignassetccemailaddress, f.foreignassetccemailaddress, false, true, false
+    FROM dbo.config f WHERE nullif(btrim(f.foreignassetccemailaddress), '') IS NOT NULL
 $$;
 
 CREATE TYPE dbo."usp_getforeignasset_originatorrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "originatorclientid" integer, "isexternal" boolean);

@@ -14,10 +14,10 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE
            (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid), l.foreignassetstatusid,
            (SELECT s.foreignassetstatusname FROM dbo.foreignassetstatus s WHERE s.foreignassetstatusid = l.foreignassetstatusid),
            l.destructionapproveddatetime, l.dispatchapproveddatetime, l.foreignassetoriginatorclientemailsentdatetime,
-           l.moduleserialno, l.manufacturerserialno,
+           coalesce(l.moduleserialno, a.moduleserialno), l.manufacturerserialno,
            (SELECT c.clientname FROM dbo.client c WHERE c.clientid = dbo.ForeignAsset_OwnerClientID(l)),
            (SELECT x.locationname FROM dbo.location x WHERE x.locationid = l.locationid)
-    FROM dbo.salesorderline l
+    FROM dbo.salesorderline l LEFT JOIN dbo.asset a ON a.assetid = l.assetid -- its serial numbers are its asset's
     WHERE dbo.ForeignAsset_State(l) = 'C'
       AND ($1 IS NULL OR upper(l.assetserialno) = upper($1)) AND ($2 IS NULL OR l.assettypeid = $2)
       AND ($3 IS NULL OR l.consignmentclientid = $3) AND ($4 IS NULL OR l.locationid = $4)

@@ -86,16 +86,16 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatlist_row" LANGUAGE sql STABLE AS $
            t."assetserialno",
            t."assettypeid",
            t."assettypename",
-           t."badgeclientname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
            t."compositedeliverydate",
            t."compositeownerclientid",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
-           t."labelclientname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
            t."locationid",
            t."manufacturername",
-           t."manufacturerserialno",
+           coalesce(t."manufacturerserialno", a."manufacturerserialno"),
            t."manufactureyear",
-           t."moduleserialno",
+           coalesce(t."moduleserialno", a."moduleserialno"),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."originatorclientid"),
            t."repatassetstatusid",
            (SELECT x."repatassetstatusname" FROM dbo."repatassetstatus" x WHERE x."repatassetstatusid" = t."repatassetstatusid"),
@@ -119,7 +119,9 @@ RETURNS SETOF dbo."usp_getsalesorderline_repatlist_row" LANGUAGE sql STABLE AS $
            CASE WHEN p.stocklocationtypeid = 7 THEN p.stocklocationname END,
            dbo.stocklocation_fullname(CASE WHEN c.stocklocationid IS NOT NULL THEN t."stocklayerstocklocationid" END),
            dbo.stocklocation_fullname(CASE WHEN p.stocklocationtypeid = 7 THEN p.parentstocklocationid ELSE p.stocklocationid END)
-    FROM dbo."salesorderline" t -- in stock: its layer, and where its cage stands (a handling unit, or a place)
+    FROM dbo."salesorderline" t
+    LEFT JOIN dbo."asset" a ON a."assetid" = t."assetid" -- its serial numbers are its asset's
+    -- in stock: its layer, and where its cage stands (a handling unit, or a place)
     LEFT JOIN dbo.stocklocation c ON c.stocklocationid = t.stockcagestocklocationid AND t.isinstock
     LEFT JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
     WHERE t."repatassetstatusid" IS NOT NULL AND ($1 IS NULL OR upper(t."assetserialno") = upper($1))

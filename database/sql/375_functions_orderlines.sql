@@ -28,28 +28,29 @@ RETURNS SETOF dbo."usp_getsalesorderline_list_row" LANGUAGE sql STABLE AS $$
            t."assetstatusid",
            t."assetid",
            (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."badgeclientname",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"),
            t."clientpalletref",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            t."dispatchorderid",
            t."dispatchordernotext",
            t."hasdispatchorderid",
-           t."labelclientname",
-           t."manufacturerserialno",
-           t."moduleserialno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"),
+           coalesce(t."manufacturerserialno", a."manufacturerserialno"),
+           coalesce(t."moduleserialno", a."moduleserialno"),
            t."salesorderlineid",
            t."salesorderno",
            t."trafficlightid",
            t."filterassetmatchtypeid",
-           t."transferfromoriginatorclientname",
-           t."transferfromsalesorderid",
-           t."transferfromsalesorderno",
-           t."transfertosalesorderid",
-           t."transfertosalesorderno",
+           (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = f."originatorclientid"),
+           f."salesorderid",
+           f."salesorderno"::text,
+           o."salesorderid",
+           o."salesorderno"::text,
            t."hasassetid",
-           t."hastransferfromsalesorderid",
-           t."hastransfertosalesorderid",
-           t."hasdropdown",
+           CASE WHEN f."salesorderid" IS NOT NULL THEN 1 END,
+           CASE WHEN o."salesorderid" IS NOT NULL THEN 1 END,
+           -- its menu has an item to open: the asset, a contract, the dispatch order or a transfer order
+           coalesce(t."assetid", t."originalservicecontractid", t."servicecontractid", t."dispatchorderid", f."salesorderid", o."salesorderid") IS NOT NULL,
            (SELECT x."assetmodelname" FROM dbo."assetmodel" x WHERE x."assetmodelid" = t."originalassetmodelid"),
            (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."originalassettypeid"),
            (SELECT x."manufacturername" FROM dbo."manufacturer" x WHERE x."manufacturerid" = t."originalmanufacturerid"),
@@ -67,6 +68,16 @@ RETURNS SETOF dbo."usp_getsalesorderline_list_row" LANGUAGE sql STABLE AS $$
            t."trackingcode",
            t."salesorderlineinvoicestatusname"
     FROM dbo."salesorderline" t
+    LEFT JOIN dbo."asset" a ON a."assetid" = t."assetid"
+    -- transferred to: the transfer order that holds the line; from: the order the line's asset was on when its
+    -- own order (a transfer order) took it
+    LEFT JOIN LATERAL (SELECT y.* FROM dbo."salesordertransferline" x JOIN dbo."salesorder" y ON y."salesorderid" = x."salesorderid"
+                       WHERE x."salesorderlineid" = t."salesorderlineid" AND x."salesorderid" <> t."salesorderid"
+                       ORDER BY x."salesordertransferlineid" DESC LIMIT 1) o ON true
+    LEFT JOIN LATERAL (SELECT y.* FROM dbo."salesordertransferline" x JOIN dbo."salesorder" y ON y."salesorderid" = x."currentsalesorderid"
+                       WHERE x."salesorderid" = t."salesorderid" AND x."currentsalesorderid" <> t."salesorderid"
+                       AND (x."assetid" = t."assetid" OR upper(x."assetserialno") = upper(t."assetserialno"))
+                       ORDER BY x."salesordertransferlineid" DESC LIMIT 1) f ON true
     WHERE ($1 IS NULL OR t."salesorderid" = $1)
       AND ($2 IS NULL OR t."assetstatusid" = $2)
       AND ($3 IS NULL OR $3 = -4
