@@ -127,8 +127,8 @@ LANGUAGE sql AS $$
     UPDATE dbo.ConveyorOutput t SET ConveyorLaneID = $1 WHERE t.ID = $2 RETURNING t.ID
 $$;
 
--- Silos/RepatAssetAllOwner_RecipientList (job 643, the industry list): the active contacts of every client marked
--- all-owner recipients (external, each blind-copied) and the
+-- Silos/RepatAssetAllOwner_RecipientList (job 643, the industry list): the list's own rows (RepatAssetAllOwner), the
+-- active contacts of every client marked all-owner recipients (external, each blind-copied) and the
 -- Config.RepatAssetCCEmailAddress (internal, the mail's To); IsExternal: the external only. The copy address is seeded where
 -- none is set, so the list is never empty.
 UPDATE dbo.Config SET RepatAssetCCEmailAddress = coalesce(nullif(RepatAssetCCEmailAddress, ''), 'repatriation@localhost');
@@ -136,6 +136,9 @@ UPDATE dbo.Config SET RepatAssetCCEmailAddress = coalesce(nullif(RepatAssetCCEma
 CREATE TYPE dbo."usp_getrepatassetallowner_recipientlist_row" AS ("emailaddress" text, "isbcc" boolean, "iscc" boolean, "displayname" text, "isexternal" boolean);
 CREATE FUNCTION dbo.usp_GetRepatAssetAllOwner_RecipientList(IsExternal boolean DEFAULT NULL)
 RETURNS SETOF dbo."usp_getrepatassetallowner_recipientlist_row" LANGUAGE sql STABLE AS $$
+    SELECT r.EmailAddress, r.IsBCC, r.IsCC, r.DisplayName, r.IsExternal FROM dbo.RepatAssetAllOwner r
+    WHERE r.EmailAddress IS NOT NULL AND ($1 IS NULL OR NOT $1 OR r.IsExternal)
+    UNION ALL
     SELECT k.EmailAddress, true, false, coalesce(k.ContactName, trim(coalesce(k.FirstName, '') || ' ' || coalesce(k.LastName, ''))), true
     FROM dbo.Contact k WHERE k.IsRepatAssetAllOwnerRecipient AND k.IsActive AND k.EmailAddress IS NOT NULL
     UNION ALL
