@@ -139,7 +139,7 @@ Public Class ForeignAssetTests
     ' the lists' serial numbers are the asset's (check-in records them there)
     RunSql(_db, "UPDATE dbo.Asset SET ManufacturerSerialNo = 'M-' || AssetSerialNo, ModuleSerialNo = 'D-' || AssetSerialNo WHERE AssetSerialNo LIKE 'LIB_-' || @p0", tag)
     Dim pending = dal.SalesOrderLine_ForeignAssetPendingList.Get(AssetSerialNo:="LIB2-" & tag).Data.Rows.Cast(Of DataRow)().Single()
-    Assert.Equal("M-LIB2-" & tag, pending.Field(Of String)("MANUFACTURERSERIALNO"))
+    Assert.Equal({"M-LIB2-" & tag, "D-LIB2-" & tag}, {pending.Field(Of String)("MANUFACTURERSERIALNO"), pending.Field(Of String)("MODULESERIALNO")})
     RunSql(_db, "UPDATE dbo.SalesOrderLine SET AssetTypeID = 1 WHERE SalesOrderID = @p0", orderId)
     RunSql(_db, "INSERT INTO dbo.ForeignAssetActionImport (""ConsignmentClientID"", ""RowNo"", ""AssetSerialNo"", ""ActionText"") VALUES (@p0, 1, 'LIB1-' || @p1, 'Return'), (@p0, 2, 'LIB2-' || @p1, 'Keep')", client, tag)
     Assert.True(dal.ForeignAssetActionImport_Validate.Execute(client).Success)
@@ -151,7 +151,8 @@ Public Class ForeignAssetTests
     Dim other = dal.SalesOrderLine_ForeignAssetDecisionInProgressList.Get(Nothing, 1, client, Nothing, Nothing).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal("LIB1-" & tag, other.Field(Of String)("ASSETSERIALNO"))
     Assert.True(dal.SalesOrderLine_ForeignAssetDecision.Execute(ForeignAssetDecisionID:=2, SalesOrderLineID:=other.Field(Of Integer)("SALESORDERLINEID"), SuggestedOwnerClientID:=owner).Success)
-    Assert.Equal("D-LIB2-" & tag, dal.SalesOrderLine_ForeignAssetConfirmedList.Get(AssetSerialNo:="LIB2-" & tag).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("MODULESERIALNO"))
+    Dim confirmed = dal.SalesOrderLine_ForeignAssetConfirmedList.Get(AssetSerialNo:="LIB2-" & tag).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({"M-LIB2-" & tag, "D-LIB2-" & tag}, {confirmed.Field(Of String)("MANUFACTURERSERIALNO"), confirmed.Field(Of String)("MODULESERIALNO")})
     Assert.Equal($"11//1/{owner},10/5//", RunSql(_db, "SELECT string_agg(concat_ws('/', AssetMatchTypeID, coalesce(ForeignAssetStatusID::text, ''), coalesce(RepatAssetStatusID::text, ''), coalesce(CompositeOwnerClientID::text, '')), ',' ORDER BY AssetSerialNo) FROM dbo.SalesOrderLine WHERE SalesOrderID = @p0 AND AssetSerialNo LIKE 'LIB%'", orderId))
 
     Assert.Equal(2, dal.SalesOrderLine_ForeignAssetDecisionReviewList.Get(ConsignmentClientID:=client).Data.Rows.Count)

@@ -89,7 +89,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendinglist_row" LANGUAGE s
            (SELECT c.clientname FROM dbo.client c WHERE c.clientid = l.labelclientid),
            (SELECT x.locationname FROM dbo.location x WHERE x.locationid = l.locationid),
            (SELECT m.manufacturername FROM dbo.manufacturer m WHERE m.manufacturerid = l.manufacturerid),
-           coalesce(l.manufacturerserialno, a.manufacturerserialno), l.manufactureyear, l.moduleserialno,
+           coalesce(l.manufacturerserialno, a.manufacturerserialno), l.manufactureyear, coalesce(l.moduleserialno, a.moduleserialno),
            (SELECT c.clientname FROM dbo.client c WHERE c.clientid = dbo.ForeignAsset_OwnerClientID(l)),
            l.salesorderlineid, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid),
            l.assetid, l.assettypeid, l.consignmentclientid, coalesce(l.foreignassetstatusid, 1), l.locationid, l.salesorderid, l.trafficlightid

@@ -14,7 +14,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetconfirmedlist_row" LANGUAGE
            (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid), l.foreignassetstatusid,
            (SELECT s.foreignassetstatusname FROM dbo.foreignassetstatus s WHERE s.foreignassetstatusid = l.foreignassetstatusid),
            l.destructionapproveddatetime, l.dispatchapproveddatetime, l.foreignassetoriginatorclientemailsentdatetime,
-           coalesce(l.moduleserialno, a.moduleserialno), l.manufacturerserialno,
+           coalesce(l.moduleserialno, a.moduleserialno), coalesce(l.manufacturerserialno, a.manufacturerserialno),
            (SELECT c.clientname FROM dbo.client c WHERE c.clientid = dbo.ForeignAsset_OwnerClientID(l)),
            (SELECT x.locationname FROM dbo.location x WHERE x.locationid = l.locationid)
     FROM dbo.salesorderline l LEFT JOIN dbo.asset a ON a.assetid = l.assetid -- its serial numbers are its asset's
