@@ -161,16 +161,6 @@ Public Class ForeignAssetTests
     Assert.Equal({"Consignment Email Not Sent", "Consignment Email Sent", "Consignment Import In Progress", "Consignment Decision In Progress"}, statuses(True))
     Assert.Equal("Originator Email Not Sent", statuses(False).First())
     Assert.Equal("LIB2-" & tag, dal.SalesOrderLine_ForeignAssetDecisionReviewList.Get(ConsignmentClientID:=client, ForeignAssetDecisionID:=3).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
-
-    ' the consignment client's recipients: its foreign asset contacts, and Data Admin's CC address (internal) unless external only
-    Assert.True(dal.Contact.Save(Nothing, client, Nothing, Nothing, "fa@example.com", Nothing, "Fa", True, False, "Rec", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, True, False, False, False).Success)
-    RunSql(_db, "UPDATE dbo.Config SET ForeignAssetCCEmailAddress = 'fa-cc@example.com'")
-    Try
-      Dim recipients = Function(external As Boolean) String.Join(",", dal.ForeignAsset_ConsignmentRecipientList.Get(client, external).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("EMAILADDRESS")))
-      Assert.Equal({"fa@example.com,fa-cc@example.com", "fa@example.com"}, {recipients(False), recipients(True)})
-    Finally
-      RunSql(_db, "UPDATE dbo.Config SET ForeignAssetCCEmailAddress = NULL")
-    End Try
   End Sub
 
   ''' <summary>

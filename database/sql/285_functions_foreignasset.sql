@@ -133,20 +133,14 @@ RETURNS void LANGUAGE sql AS $$
     WHERE l.salesorderlineid = $1 AND coalesce(l.foreignassetstatusid, 5) <= 6;
 $$;
 
--- The active foreign asset notification contacts of a client (external), and the Config.ForeignAssetCCEmailAddress
--- copy (internal), as the repat recipient lists (322) give theirs; IsExternal (the external only) is applied by the
--- Silo (ApplyLinq), which keeps the full list for both.
+-- The active foreign asset notification contacts of a client.
 CREATE TYPE dbo."usp_getforeignasset_consignmentrecipientlist_row" AS ("consignmentclientid" integer, "displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "isexternal" boolean);
 CREATE FUNCTION dbo.usp_GetForeignAsset_ConsignmentRecipientList(ConsignmentClientID integer DEFAULT NULL, IsExternal boolean DEFAULT NULL)
 RETURNS SETOF dbo."usp_getforeignasset_consignmentrecipientlist_row" LANGUAGE sql STABLE AS $$
-    SELECT r.* FROM (
-        SELECT c.clientid, coalesce(c.contactname, btrim(concat(c.firstname, ' ', c.lastname))), c.emailaddress, false, coalesce(c.iscc, false), true
-        FROM dbo.contact c
-        WHERE c.clientid = $1 AND coalesce(c.isactive, true) AND c.isforeignassetrecipient AND nullif(btrim(c.emailaddress), '') IS NOT NULL
-        ORDER BY c.contactid) r
-    UNION ALL
-    SELECT $1, f.foreignassetccemailaddress, f.foreignassetccemailaddress, false, true, false
-    FROM dbo.config f WHERE nullif(btrim(f.foreignassetccemailaddress), '') IS NOT NULL
+    SELECT c.clientid, coalesce(c.contactname, btrim(concat(c.firstname, ' ', c.lastname))), c.emailaddress, false, coalesce(c.iscc, false), true
+    FROM dbo.contact c
+    WHERE c.clientid = $1 AND coalesce(c.isactive, true) AND c.isforeignassetrecipient AND nullif(btrim(c.emailaddress), '') IS NOT NULL
+    ORDER BY c.contactid
 $$;
 
 CREATE TYPE dbo."usp_getforeignasset_originatorrecipientlist_row" AS ("displayname" text, "emailaddress" text, "isbcc" boolean, "iscc" boolean, "originatorclientid" integer, "isexternal" boolean);
