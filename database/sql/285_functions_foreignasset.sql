@@ -89,11 +89,11 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetpendinglist_row" LANGUAGE s
            (SELECT c.clientname FROM dbo.client c WHERE c.clientid = l.labelclientid),
            (SELECT x.locationname FROM dbo.location x WHERE x.locationid = l.locationid),
            (SELECT m.manufacturername FROM dbo.manufacturer m WHERE m.manufacturerid = l.manufacturerid),
-           l.manufacturerserialno, l.manufactureyear, l.moduleserialno,
+           coalesce(l.manufacturerserialno, a.manufacturerserialno), l.manufactureyear, coalesce(l.moduleserialno, a.moduleserialno),
            (SELECT c.clientname FROM dbo.client c WHERE c.clientid = dbo.ForeignAsset_OwnerClientID(l)),
            l.salesorderlineid, (SELECT o.salesorderno FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid),
            l.assetid, l.assettypeid, l.consignmentclientid, coalesce(l.foreignassetstatusid, 1), l.locationid, l.salesorderid, l.trafficlightid
-    FROM dbo.salesorderline l
+    FROM dbo.salesorderline l LEFT JOIN dbo.asset a ON a.assetid = l.assetid -- its serial numbers are its asset's
     WHERE dbo.ForeignAsset_State(l) = 'P'
       AND ($1 IS NULL OR upper(l.assetserialno) = upper($1)) AND ($2 IS NULL OR l.assettypeid = $2)
       AND ($3 IS NULL OR l.consignmentclientid = $3) AND ($4 IS NULL OR l.locationid = $4)
