@@ -617,6 +617,11 @@ Public Class AssetFlowScreensTests
     Dim dialog = OpenDialog(Of GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)(GetType(GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Configuration),
                    New GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.SpawnParameters With {.DeliveryPalletStockLocationID = pallet, .SalesOrderMode_IsNotCheckInPhotoReq = True})
     Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)
+    ' the screen reads its focused control as the box is left: the dialog must have taken the focus first
+    Ui.WaitUntil(Function() Ui.OnUI(dialog, Function()
+                                              fields.AssetSerialNoTextBox.Controls(0).Focus()
+                                              Return dialog.ActiveControl IsNot Nothing
+                                            End Function), "the serial box's focus")
     Ui.OnUI(dialog, Function()
                       Dim box = fields.AssetSerialNoTextBox.Controls(0) ' typed in, then the box is left (Tab): the serial's look-up
                       box.Focus()
