@@ -2,6 +2,17 @@
 -- from dbo.location by a stock location's ID; here they read the stock location's own name (240's
 -- dbo.stocklocation_fullname: a layer as "C12 - L3"). Otherwise as generated.
 
+-- A line of a match type filter's choice: its own match type, or a composite value of Enums.AssetMatchType (375: -5 All
+-- Original, -4 All, -3 All Checked In, -2 All Except Foreign, -1 All Foreign); no line (NULL) only for All or none
+CREATE FUNCTION dbo.SalesOrderLine_IsMatchType(l dbo.salesorderline, MatchTypeID integer)
+RETURNS boolean LANGUAGE sql STABLE AS $$
+    SELECT $2 IS NULL OR $2 = -4
+        OR ($2 = -5 AND ($1).assetmatchtypeid IS DISTINCT FROM 12) OR ($2 = -3 AND ($1).checkedindate IS NOT NULL)
+        OR ($2 = -2 AND NOT (coalesce(($1).isforeignasset, false) OR coalesce(($1).assetmatchtypeid IN (3, 4, 10, 11), false)))
+        OR ($2 = -1 AND (coalesce(($1).isforeignasset, false) OR coalesce(($1).assetmatchtypeid IN (3, 4, 10, 11), false)))
+        OR coalesce(coalesce(($1).filterassetmatchtypeid, ($1).assetmatchtypeid) = $2, false)
+$$;
+
 -- (was generated) Silos/Asset_List: its Stock Item Ref is the cage ("C12", the Layer beside it), its Receipt Ref its order's;
 -- the delivery dates are its arrival date's (the Silo narrows by the other filters itself)
 CREATE TYPE dbo."usp_getasset_list_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assettypeid" integer, "assettypename" text, "locationid" integer, "manufactureyear" integer, "moduleserialno" text, "assetmatchtypename" text, "assetstatusname" text, "compositedeliverydate" date, "servicecontractname" text, "manufacturerserialno" text, "consignmentclientname" text, "filterassetstatusid" integer, "salesorderno" integer, "trafficlightid" integer, "assetmodelname" text, "manufacturerid" integer, "manufacturername" text, "salesorderlinecount" integer, "badgeclientid" integer, "badgeclientname" text, "labelclientid" integer, "labelclientname" text, "weighbridgeticketname" text, "criticalfailserviceitemshortnotes" text, "isinstorage" boolean, "isnotinstorage" boolean, "salesorderid" integer, "consignmentclientid" integer, "servicecontractid" integer, "lastprocessedtext" text, "filterservicetypeid" integer, "hasnomanufactureyear" boolean, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "instockhandlingunitstocklocationname" text, "instockstockcagestocklocationid" integer, "instockstocklocationstocklocationid" integer, "instockstocklocationstocklocationname" text, "locationname" text, "filterassetmatchtypeid" integer, "modelgroupname" text, "instockdispatchpalletstocklocationid" integer, "isdispatchlayer" boolean, "isinstockanddispatchlayerorstocklayer" boolean, "isstocklayer" boolean, "instockstocklocationname" text, "instockstocklocationno" integer, "compositeownerclientid" integer, "compositeownerclientname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "workflowtypeid" integer, "workflowtypename" text);
@@ -80,11 +91,7 @@ RETURNS SETOF dbo."usp_getasset_list_row" LANGUAGE sql STABLE AS $$
       AND ($6 IS NULL OR t.compositedeliverydate >= $6) AND ($7 IS NULL OR t.compositedeliverydate <= $7) -- its arrival date
       AND ($8 IS NULL OR t.assetstatusid = $8) AND ($17 IS NULL OR EXISTS (SELECT 1 FROM dbo.servicecontract x
            WHERE x.servicecontractid = t.servicecontractid AND x.servicetypeid = $17)) -- the status and service type asked
-      AND ($22 IS NULL OR $22 = -4 -- its line's match type, or a composite value (375)
-           OR ($22 = -5 AND l.assetmatchtypeid IS DISTINCT FROM 12) OR ($22 = -3 AND l.checkedindate IS NOT NULL)
-           OR ($22 = -2 AND NOT (coalesce(l.isforeignasset, false) OR coalesce(l.assetmatchtypeid IN (3, 4, 10, 11), false)))
-           OR ($22 = -1 AND (coalesce(l.isforeignasset, false) OR coalesce(l.assetmatchtypeid IN (3, 4, 10, 11), false)))
-           OR coalesce(l.filterassetmatchtypeid, l.assetmatchtypeid) = $22)
+      AND dbo.SalesOrderLine_IsMatchType(l, $22) -- its line's match type, or a composite value
     ORDER BY t."assetid"
 $$;
 

@@ -80,12 +80,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_list_row" LANGUAGE sql STABLE AS $$
                        ORDER BY x."salesordertransferlineid" DESC LIMIT 1) f ON true
     WHERE ($1 IS NULL OR t."salesorderid" = $1)
       AND ($2 IS NULL OR t."assetstatusid" = $2)
-      AND ($3 IS NULL OR $3 = -4
-           OR ($3 = -5 AND t."assetmatchtypeid" IS DISTINCT FROM 12)
-           OR ($3 = -3 AND t."checkedindate" IS NOT NULL)
-           OR ($3 = -2 AND NOT (t."isforeignasset" OR coalesce(t."assetmatchtypeid" IN (3, 4, 10, 11), false)))
-           OR ($3 = -1 AND (t."isforeignasset" OR coalesce(t."assetmatchtypeid" IN (3, 4, 10, 11), false)))
-           OR coalesce(t."filterassetmatchtypeid", t."assetmatchtypeid") = $3)
+      AND dbo.SalesOrderLine_IsMatchType(t, $3)
       AND ($4 IS NULL OR t."originalservicecontractid" = $4)
     ORDER BY t."salesorderlineid"
 $$;

@@ -73,11 +73,7 @@ RETURNS SETOF dbo."usp_getasset_export_row" LANGUAGE sql STABLE AS $$
       AND ($1 IS NULL OR t.compositedeliverydate >= $1) AND ($2 IS NULL OR t.compositedeliverydate <= $2) -- its arrival date
       AND ($8 IS NULL OR t.assetstatusid = $8) AND ($9 IS NULL OR EXISTS (SELECT 1 FROM dbo.servicecontract x
            WHERE x.servicecontractid = t.servicecontractid AND x.servicetypeid = $9)) -- the status and service type asked
-      AND ($22 IS NULL OR $22 = -4 -- its line's match type, or a composite value (375)
-           OR ($22 = -5 AND l.assetmatchtypeid IS DISTINCT FROM 12) OR ($22 = -3 AND l.checkedindate IS NOT NULL)
-           OR ($22 = -2 AND NOT (coalesce(l.isforeignasset, false) OR coalesce(l.assetmatchtypeid IN (3, 4, 10, 11), false)))
-           OR ($22 = -1 AND (coalesce(l.isforeignasset, false) OR coalesce(l.assetmatchtypeid IN (3, 4, 10, 11), false)))
-           OR coalesce(l.filterassetmatchtypeid, l.assetmatchtypeid) = $22)
+      AND dbo.SalesOrderLine_IsMatchType(l, $22) -- its line's match type, or a composite value
     ORDER BY t."assetid"
 $$;
 
