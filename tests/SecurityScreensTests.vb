@@ -252,9 +252,17 @@ Public Class SecurityScreensTests
   End Sub
 
   <Fact>
-  Public Sub RolePermissionEditorSavesThePermissionTypeTheListShows()
+  Public Sub RolePermissionsSortByAHeaderClickAndTheEditorSavesThePermissionTypeTheListShows()
     Dim grid = OpenScreen(Of GALROREN.Main.Screens.DBUserRoleSecurity.List.Fields)("DBUserRoleSecurity_List").Grid
     WaitUntil(Function() OnUI(Of Boolean)(_form, Function() grid.Data IsNot Nothing), "the role permissions")
+    ' A click on the Security Group header sorts the list by it.
+    Dim firstShown = OnUI(_form, Function()
+                                   Dim view = Descendants(grid).OfType(Of DataGridView)().First()
+                                   Dim column = view.Columns("SECURITYGROUPNAME")
+                                   GetType(DataGridView).GetMethod("OnColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New DataGridViewCellMouseEventArgs(column.Index, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
+                                   Return CStr(view.Rows(0).Cells(column.Index).Value)
+                                 End Function)
+    Assert.Equal(grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)("SECURITYGROUPNAME")).OrderBy(Function(n) n, StringComparer.CurrentCultureIgnoreCase).First(), firstShown)
     Dim row = OnUI(_form, Function() grid.Data.AsEnumerable().First(Function(r) r.Field(Of String)("USERROLENAME") = "System"))
     Dim id = row.Field(Of Integer)("USERROLESECURITYID")
     Dim newType = If(row.Field(Of Integer)("PERMISSIONTYPEID") = 2, 3, 2)

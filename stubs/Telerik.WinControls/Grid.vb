@@ -283,7 +283,21 @@ Namespace Telerik.WinControls.UI
                 index += 1
             Next
             If index > 0 Then GridControl.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DisplayIndex = index - 1).Frozen = True
+            BindColumnNames(TryCast(GridControl.DataSource, DataTable))
             ApplyColumnReadOnly()
+        End Sub
+
+        ''' <summary>
+        ''' Binds each column by the table's own spelling of its field (the fields are named in upper case, the
+        ''' table's columns may be lower case): a DataGridView shows a column's cells whatever the case, but sorts
+        ''' on a header click by the exact name. A column the table does not hold is not sortable.
+        ''' </summary>
+        Private Sub BindColumnNames(table As DataTable)
+            If table Is Nothing Then Exit Sub
+            For Each native As DataGridViewColumn In GridControl.Columns
+                Dim i = table.Columns.IndexOf(native.DataPropertyName)
+                If i >= 0 Then native.DataPropertyName = table.Columns(i).ColumnName Else native.SortMode = DataGridViewColumnSortMode.NotSortable
+            Next
         End Sub
 
         Private Sub ApplyColumnReadOnly()
@@ -306,6 +320,7 @@ Namespace Telerik.WinControls.UI
                 ' the control that asked for them, whose Validated then binds again in the middle of this binding).
                 GridControl.EditMode = DataGridViewEditMode.EditProgrammatically
                 Try
+                    BindColumnNames(TryCast(value, DataTable))
                     GridControl.DataSource = value
                 Finally
                     GridControl.EditMode = DataGridViewEditMode.EditOnEnter
