@@ -269,6 +269,36 @@ Namespace Telerik.WinControls.UI
         Public ReadOnly Property PanelElement As New RadScrollablePanelElement
         Public ReadOnly Property VerticalScrollbar As New VerticalScrollbar
         Public Property ThemeName As String
+        Private _width As Integer
+
+        ''' <summary>
+        ''' Mono's X11 driver hides a window sized to width 0 until it is sized again; a late resize event
+        ''' from before can give the control its old size back first, so growing again sizes nothing and the
+        ''' window stays hidden (a filter panel opened collapsed, then expanded, drawn empty). When this panel
+        ''' grows from width 0, its parent and content are sized again (one pixel out and back), which shows them.
+        ''' </summary>
+        Protected Overrides Sub OnSizeChanged(e As EventArgs)
+            MyBase.OnSizeChanged(e)
+            If _width = 0 AndAlso Width > 0 AndAlso IsHandleCreated Then BeginInvoke(New Action(AddressOf ResizeAgain))
+            _width = Width
+        End Sub
+
+        Private Sub ResizeAgain()
+            For Each control In {Parent}.Concat(Descendants(Me))
+                If control Is Nothing OrElse control.Width = 0 OrElse control.Height = 0 Then Continue For
+                control.Height += 1
+                control.Height -= 1
+            Next
+        End Sub
+
+        Private Shared Iterator Function Descendants(control As Control) As IEnumerable(Of Control)
+            For Each child As Control In control.Controls
+                Yield child
+                For Each grandChild In Descendants(child)
+                    Yield grandChild
+                Next
+            Next
+        End Function
 
         Protected Overrides Sub OnScroll(se As ScrollEventArgs)
             MyBase.OnScroll(se)
