@@ -485,16 +485,39 @@ Public Class AssetFlowScreensTests
   End Sub
 
   ''' <summary>Service Contract Req Details, opened from its summary with a client and asset type, enables its
-  ''' drop-down of that client's contracts of the type.</summary>
+  ''' drop-down of that client's contracts of the type; a row ticked with no contract chosen locks it, its Save fails,
+  ''' and after Cancel the drop-down is enabled again.</summary>
   <Fact>
-  Public Sub ServiceContractReqDetailsOffersTheClientsContractsOfTheType()
+  Public Sub ServiceContractReqDetailsOffersTheClientsContractsOfTheTypeAgainAfterAFailedSaveIsCancelled()
     Dim order = NewOrder(_db, "AFS contract req")
     Dim contract = _dal.ServiceContract.Save(1, order.ClientID, True, Nothing, Nothing, "AFS req " & order.ClientID, 1, False, Nothing, True)
     Assert.True(_dal.ServiceContract_Confirm.Execute(contract.ReturnValue, False).Success)
+    Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:="AFS-SCR-" & order.SalesOrderID, AssetTypeID:=1)
+    Assert.True(line.Success, line.ExtendedErrorMessage)
     Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.Fields)(_form,
                    Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.Configuration),
                            New GALROREN.Main.Screens.SalesOrderLine_ServiceContractReq.Details.SpawnParameters With {.AssetTypeID = 1, .ConsignmentClientID = order.ClientID}, False))
-    Assert.Equal(PermissionType.FullAccess, Ui.OnUI(_form, Function() fields.ServiceContractIDComboBox.ControlPermissions.CurrentPermissionType))
+    Dim comboPermission = Function() Ui.OnUI(_form, Function() fields.ServiceContractIDComboBox.ControlPermissions.CurrentPermissionType)
+    Assert.Equal(PermissionType.FullAccess, comboPermission())
+    Ui.WaitUntil(Function() Ui.OnUI(Of Boolean)(_form, Function() fields.Grid.Data IsNot Nothing AndAlso fields.Grid.Data.Rows.Count = 1), "the asset waiting for a contract")
+    Ui.OnUI(_form, Function()
+                     Dim view = Ui.Descendants(fields.Grid).OfType(Of System.Windows.Forms.DataGridView)().First()
+                     view.Rows(0).Cells(Silos.SalesOrderLine_IsCheckedInServiceContractReq.Fields.ISSELECTED).Value = True
+                     Return True
+                   End Function)
+    Assert.NotEqual(PermissionType.FullAccess, comboPermission())
+    For Each button In {fields.GridSaveButton, fields.GridCancelButton}
+      _form.BeginInvoke(New Action(Sub() button.ButtonControl.PerformClick()))
+      Threading.Thread.Sleep(1500)
+      Ui.OnUI(_form, Function()
+                       For Each box In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                         box.Close()
+                       Next
+                       Return True
+                     End Function)
+    Next
+    Assert.Equal(DBNull.Value, Scalar(_db, "SELECT ServiceContractID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", line.ReturnValue))
+    Assert.Equal(PermissionType.FullAccess, comboPermission())
   End Sub
 
   ''' <summary>Add Stock Cage takes its consignment client and tick boxes; ticking Internal Use Only locks the asset type.</summary>

@@ -1114,13 +1114,9 @@ Public Class BusinessLogic
                 .FilterPanelClearButton.ControlPermissions.ModalPermissionType = modalMenuPermissionType
 
                 ' ... non-filter combobox
-                If userInteractionType = RalnoRo.WinForms.Constants.UserInteractionType.Edit Then
-                    .ServiceContractIDComboBox.ControlPermissions.ModalPermissionType = activeWindowsPermissionType
-                ElseIf userInteractionType = RalnoRo.WinForms.Constants.UserInteractionType.NoAction Then
+                .ServiceContractIDComboBox.ControlPermissions.ModalPermissionType = activeWindowsPermissionType
+                If userInteractionType = RalnoRo.WinForms.Constants.UserInteractionType.NoAction OrElse userInteractionType = RalnoRo.WinForms.Constants.UserInteractionType.Save Then
                     .Grid.ControlPermissions.ModalPermissionType = activeWindowsPermissionType
-                ElseIf userInteractionType = RalnoRo.WinForms.Constants.UserInteractionType.Save Then
-                    .Grid.ControlPermissions.ModalPermissionType = activeWindowsPermissionType
-                    .ServiceContractIDComboBox.ControlPermissions.ModalPermissionType = activeWindowsPermissionType
                 End If
 
                 ' ... Grid dependent orphan buttons
