@@ -275,21 +275,32 @@ Namespace Telerik.WinControls.UI
         ''' Mono's X11 driver hides a window sized to width 0 until it is sized again; a late resize event
         ''' from before can give the control its old size back first, so growing again sizes nothing and the
         ''' window stays hidden (a filter panel opened collapsed, then expanded, drawn empty). When this panel
-        ''' grows from width 0, its parent and content are sized again (one pixel out and back), which shows them.
+        ''' scrolls and grows from width 0, the windows left hidden so in the panel around it (a filter panel's
+        ''' title, fields and buttons) are given their size again, which shows them.
         ''' </summary>
         Protected Overrides Sub OnSizeChanged(e As EventArgs)
             MyBase.OnSizeChanged(e)
-            If _width = 0 AndAlso Width > 0 AndAlso IsHandleCreated Then BeginInvoke(New Action(AddressOf ResizeAgain))
+            If AutoScroll AndAlso _width = 0 AndAlso Width > 0 AndAlso IsHandleCreated Then BeginInvoke(New Action(AddressOf ShowAgain))
             _width = Width
         End Sub
 
-        Private Sub ResizeAgain()
-            For Each control In {Parent}.Concat(Descendants(Me))
-                If control Is Nothing OrElse control.Width = 0 OrElse control.Height = 0 Then Continue For
-                control.Height += 1
-                control.Height -= 1
+        Private Sub ShowAgain()
+            Dim setWindowPos = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")?.GetMethod("SetWindowPos", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
+            Dim area = If(Parent?.Parent, Parent)
+            For Each control In {area}.Concat(Descendants(area)).Where(AddressOf IsLeftHidden).ToList()
+                setWindowPos?.Invoke(Nothing, {control.Handle, control.Left, control.Top, control.Width, control.Height})
             Next
         End Sub
+
+        ''' <summary>The control has a size, but Mono's window of it is still marked as sized to 0 (Hwnd.zero_sized).</summary>
+        Private Shared Function IsLeftHidden(control As Control) As Boolean
+            If control Is Nothing OrElse Not control.IsHandleCreated OrElse control.Width = 0 OrElse control.Height = 0 Then Return False
+            Dim hwndType = GetType(Control).Assembly.GetType("System.Windows.Forms.Hwnd")
+            Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+            Dim hwnd = hwndType?.GetMethod("ObjectFromHandle", flags Or Reflection.BindingFlags.Static)?.Invoke(Nothing, {control.Handle})
+            Dim zeroSized = hwndType?.GetField("zero_sized", flags Or Reflection.BindingFlags.Instance)
+            Return hwnd IsNot Nothing AndAlso zeroSized IsNot Nothing AndAlso CBool(zeroSized.GetValue(hwnd))
+        End Function
 
         Private Shared Iterator Function Descendants(control As Control) As IEnumerable(Of Control)
             For Each child As Control In control.Controls
