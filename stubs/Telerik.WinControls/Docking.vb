@@ -420,12 +420,17 @@ Namespace Telerik.WinControls.UI.Docking
             If window.Page IsNot Nothing Then
                 window.Page.Controls.Remove(window)
                 ' Mono's tab control raises a selection change when a page before the selected one goes, the same page
-                ' staying selected; none when the selected page goes, though the next page takes its place.
+                ' staying selected; none when the selected page goes, though the next page takes its place. That change
+                ' also takes the focus (Control.Focus, skipped while Mono's is_focusing is set), which left a grid being
+                ' edited on the active window (its screen then dropping the half-entered new row): the focus stays.
+                Dim isFocusing = GetType(Control).GetField("is_focusing", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
                 _isActivating = True
+                isFocusing?.SetValue(MainDocumentStrip.Tabs, True)
                 Try
                     MainDocumentStrip.Tabs.TabPages.Remove(window.Page)
                 Finally
                     _isActivating = False
+                    isFocusing?.SetValue(MainDocumentStrip.Tabs, False)
                 End Try
                 window.Page.Dispose()
             End If
