@@ -267,7 +267,7 @@ Public Class WinFormsScreenTests
     End Sub
 
     ''' <summary>Service Contract Details: V on Service Steps leaves that tab alone in front until Save, which stores the
-    ''' new order and shows the tabs again; a Contract Settings tick stays and is saved.</summary>
+    ''' new order and shows the tabs again; a Contract Settings tick stays and is saved; the first entry on a clean tab stays.</summary>
     <Fact>
     Public Sub ServiceContractTabEditHidesTheOtherTabsUntilSaved()
         Dim client = NewClient(_db, "Tabs client")
@@ -300,6 +300,36 @@ Public Class WinFormsScreenTests
         act(Sub() screen.ServiceContract_CheckInSaveButton.ButtonControl.PerformClick())
         Assert.Equal(allTabs, shown())
         Assert.Equal(True, RunSql(_db, "SELECT IsAssetModelReq FROM dbo.ServiceContract WHERE ServiceContractID = @p0", contract))
+
+        ' The first entry on a clean Model Groups tab, then on a clean Model Group Items tab, stays in its new row as the
+        ' screen hides the other tabs.
+        act(Sub() screen.Tabs.SelectTab("ModelGroup"))
+        WaitUntil(Function() OnUI(Of Boolean)(_form, Function() screen.ModelGroupGrid.Data IsNot Nothing), "the model groups")
+        act(Sub()
+                Dim view = Descendants(screen.ModelGroupGrid).OfType(Of System.Windows.Forms.DataGridView)().First()
+                view.Focus()
+                view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(GALROREN.Common.DAL.Silos.ModelGroup.Fields.MODELGROUPNAME)
+                view.BeginEdit(True)
+                view.EditingControl.Text = "Tabs group"
+                view.NotifyCurrentCellDirty(True)
+                view.CurrentRow.Cells(GALROREN.Common.DAL.Silos.ModelGroup.Fields.ISACTIVE).Value = True
+            End Sub)
+        Assert.Equal((1, 1), OnUI(_form, Function() (screen.Tabs.TabDock.DockWindows.Count, screen.ModelGroupGrid.Data.AsEnumerable().Count(Function(r) r.RowState = DataRowState.Added))))
+        act(Sub() screen.ModelGroupSaveButton.ButtonControl.PerformClick())
+        Assert.Equal("Tabs group", RunSql(_db, "SELECT ModelGroupName FROM dbo.ModelGroup WHERE ServiceContractID = @p0 AND IsActive", contract))
+        act(Sub() screen.Tabs.SelectTab("ModelGroupItem"))
+        WaitUntil(Function() OnUI(Of Boolean)(_form, Function() screen.ModelGroupItemGrid.Data IsNot Nothing), "the model group items")
+        act(Sub()
+                Dim view = Descendants(screen.ModelGroupItemGrid).OfType(Of System.Windows.Forms.DataGridView)().First()
+                view.Focus()
+                view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(GALROREN.Common.DAL.Silos.ModelGroupItem.Fields.MODELGROUPID)
+                CType(view.EditingControl, System.Windows.Forms.ComboBox).SelectedIndex = 0
+                view.NotifyCurrentCellDirty(True)
+                view.CommitEdit(System.Windows.Forms.DataGridViewDataErrorContexts.Commit)
+            End Sub)
+        Assert.Equal((1, 1), OnUI(_form, Function() (screen.Tabs.TabDock.DockWindows.Count, screen.ModelGroupItemGrid.Data.AsEnumerable().Count(Function(r) r.RowState = DataRowState.Added))))
+        act(Sub() screen.ModelGroupItemCancelButton.ButtonControl.PerformClick())
+        Assert.Equal(allTabs, shown())
     End Sub
 
     ''' <summary>Client Report Text with typing not yet saved: a click on another tab is refused and the typing stays;
