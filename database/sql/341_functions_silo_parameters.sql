@@ -49,26 +49,6 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_monthlyfee_row" LANGUAGE sql STABLE 
     ORDER BY t."clientinvoicelineid"
 $$;
 
--- Silos/ClientInvoiceLine_PalletStorage
-CREATE TYPE dbo."usp_getclientinvoiceline_palletstorage_row" AS ("clientinvoiceid" integer, "compositestartdate" date, "fromdate" date, "invoicelinetypename" text, "itemqty" integer, "laststocklocationname" text, "linepriceexcvat" numeric, "todate" date, "clientprice" numeric);
-CREATE FUNCTION dbo."usp_getclientinvoiceline_palletstorage"("clientinvoiceid" integer DEFAULT NULL)
-RETURNS SETOF dbo."usp_getclientinvoiceline_palletstorage_row" LANGUAGE sql STABLE AS $$
-    SELECT t."clientinvoiceid",
-           coalesce(t."compositestartdate", t."fromdate"), -- the storage's start and its last place, as 425's ClientInvoiceLine_Detail
-           t."fromdate",
-           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
-           t."itemqty",
-           coalesce(t."laststocklocationname", t."stocklocationname",
-                    (SELECT s."stockcagestocklocationname" FROM dbo."salesorderline" s WHERE s."salesorderid" = t."salesorderid"
-                     AND (s."assetid" = t."assetid" OR upper(s."assetserialno") = upper(t."assetserialno")) ORDER BY s."salesorderlineid" LIMIT 1)),
-           t."linepriceexcvat",
-           t."todate",
-           t."clientprice"
-    FROM dbo."clientinvoiceline" t
-    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
-    ORDER BY t."clientinvoicelineid"
-$$;
-
 -- Silos/ClientInvoiceQueryFile
 CREATE TYPE dbo."usp_getclientinvoicequeryfile_row" AS ("clientinvoicequeryfileid" integer, "clientinvoicequeryid" integer, "filerefid" integer, "lastupdatedtext" text, "filereffullname" text);
 CREATE FUNCTION dbo."usp_getclientinvoicequeryfile"("clientinvoicequeryid" integer DEFAULT NULL)

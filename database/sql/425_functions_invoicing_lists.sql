@@ -356,6 +356,79 @@ RETURNS TABLE (clientinvoicelineid integer, dispatchorderno integer, dispatchloa
     WHERE $1 IS NULL OR t.clientinvoiceid = $1
 $$;
 
+-- Invoiceable Activity: the invoice lines by the screen's filters.
+CREATE TYPE dbo."usp_getclientinvoiceline_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "clientid" integer, "clientinvoicelineid" integer, "clientname" text, "clientpriceid" integer, "clientpriceref" text, "compositeenddate" date, "compositestartdate" date, "dispatchloadid" integer, "dispatchorderno" integer, "failurecode" text, "fromdate" date, "hazardgroupid" integer, "hazardgroupname" text, "invoicelinetypeid" integer, "invoicelinetypename" text, "itemqty" integer, "noofdays" integer, "processeddate" date, "processeddatetime" timestamp, "salesorderid" integer, "salesorderno" integer, "servicecontractid" integer, "servicecontractname" text, "serviceitemname" text, "smartmetergroupid" integer, "smartmetergroupname" text, "todate" date, "trafficlightid" integer, "certificateno" integer, "dispatchloadno" integer, "stocklocationname" text, "isassetactivity" boolean, "isassetstorage" boolean, "isallresortandpalletisation" boolean, "clientinvoiceid" integer, "destructioncertificateid" integer, "stocktakeref" text, "hasclientinvoiceid" integer, "istransportinboundcostplusbasis" boolean, "istransportoutboundcostplusbasis" boolean, "invoiceref" text, "hazardousbatteryconsignmentclientid" integer, "hazardousbatteryconsignmentclientname" text, "clientinvoicelinestatusname" text, "istonnedestroyed" boolean, "hasclientprice" boolean, "hasnoclientprice" boolean, "clientinvoicegroupid" integer, "clientinvoicegroupname" text, "clientprice" numeric, "linepriceexcvat" numeric);
+CREATE FUNCTION dbo.usp_GetClientInvoiceLine(AssetModelID integer DEFAULT NULL, AssetSerialNo text DEFAULT NULL,
+        AssetTypeID integer DEFAULT NULL, ClientID integer DEFAULT NULL, ClientPriceID integer DEFAULT NULL,
+        DispatchOrderNo integer DEFAULT NULL, HazardGroupID integer DEFAULT NULL, InvoiceLineTypeID integer DEFAULT NULL,
+        ProcessedDate date DEFAULT NULL, SalesOrderID integer DEFAULT NULL, ServiceContractID integer DEFAULT NULL,
+        SmartMeterGroupID integer DEFAULT NULL, CertificateNo integer DEFAULT NULL, DispatchLoadNo integer DEFAULT NULL,
+        StockLocationName text DEFAULT NULL, ClientInvoiceID integer DEFAULT NULL,
+        HazardousBatteryConsignmentClientID integer DEFAULT NULL, HasClientPrice boolean DEFAULT NULL,
+        HasNoClientPrice boolean DEFAULT NULL, ClientInvoiceGroupID integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
+    SELECT t.assetid, t.assetmodelid, (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.assetmodelid),
+           t.assetserialno, t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
+           t.clientid, t.clientinvoicelineid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.clientid),
+           t.clientpriceid, t.clientpriceref, t.compositeenddate, t.compositestartdate, t.dispatchloadid, t.dispatchorderno,
+           e.failurecode, t.fromdate, t.hazardgroupid, (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = t.hazardgroupid),
+           t.invoicelinetypeid, (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid),
+           t.itemqty, t.noofdays, t.processeddate, t.processeddatetime, t.salesorderid, t.salesorderno, t.servicecontractid,
+           (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid),
+           e.serviceitemname, t.smartmetergroupid,
+           (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = t.smartmetergroupid),
+           t.todate, t.trafficlightid, t.certificateno, t.dispatchloadno, t.stocklocationname, t.isassetactivity, t.isassetstorage,
+           coalesce(t.isallresortandpalletisation, t.invoicelinetypeid IN (30, 31, 32, 60)), -- Resort And Palletisation For ...
+           t.clientinvoiceid, t.destructioncertificateid, t.stocktakeref, t.clientinvoiceid,
+           coalesce(t.istransportinboundcostplusbasis, t.invoicelinetypeid = 54), coalesce(t.istransportoutboundcostplusbasis, t.invoicelinetypeid = 55),
+           t.invoiceref, t.hazardousbatteryconsignmentclientid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.hazardousbatteryconsignmentclientid),
+           coalesce(t.clientinvoicelinestatusname, 'Missing Prices'), t.istonnedestroyed, coalesce(t.hasclientprice, false),
+           NOT coalesce(t.hasclientprice, false), t.clientinvoicegroupid,
+           (SELECT x.clientinvoicegroupname FROM dbo.clientinvoicegroup x WHERE x.clientinvoicegroupid = t.clientinvoicegroupid),
+           t.clientprice, t.linepriceexcvat
+    FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($16) e ON e.clientinvoicelineid = t.clientinvoicelineid -- its service step and critical failure code
+    WHERE ($1 IS NULL OR t.assetmodelid = $1)
+      AND ($2 IS NULL OR upper(t.assetserialno) = upper($2))
+      AND ($3 IS NULL OR t.assettypeid = $3)
+      AND ($4 IS NULL OR t.clientid = $4)
+      AND ($5 IS NULL OR t.clientpriceid = $5)
+      AND ($6 IS NULL OR t.dispatchorderno = $6)
+      AND ($7 IS NULL OR t.hazardgroupid = $7)
+      AND ($8 IS NULL OR t.invoicelinetypeid = $8)
+      AND ($9 IS NULL OR t.processeddate = $9)
+      AND ($10 IS NULL OR t.salesorderid = $10)
+      AND ($11 IS NULL OR t.servicecontractid = $11)
+      AND ($12 IS NULL OR t.smartmetergroupid = $12)
+      AND ($13 IS NULL OR t.certificateno = $13)
+      AND ($14 IS NULL OR t.dispatchloadno = $14)
+      AND ($15 IS NULL OR upper(t.stocklocationname) = upper($15))
+      AND ($16 IS NULL OR t.clientinvoiceid = $16)
+      AND ($17 IS NULL OR t.hazardousbatteryconsignmentclientid = $17)
+      AND (NOT coalesce($18, false) OR coalesce(t.hasclientprice, false))
+      AND (NOT coalesce($19, false) OR NOT coalesce(t.hasclientprice, false))
+      AND ($20 IS NULL OR t.clientinvoicegroupid = $20)
+    ORDER BY t.clientinvoicelineid
+$$;
+
+-- Silos/ClientInvoiceLine_PalletStorage
+CREATE TYPE dbo."usp_getclientinvoiceline_palletstorage_row" AS ("clientinvoiceid" integer, "compositestartdate" date, "fromdate" date, "invoicelinetypename" text, "itemqty" integer, "laststocklocationname" text, "linepriceexcvat" numeric, "todate" date, "clientprice" numeric);
+CREATE FUNCTION dbo."usp_getclientinvoiceline_palletstorage"("clientinvoiceid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getclientinvoiceline_palletstorage_row" LANGUAGE sql STABLE AS $$
+    SELECT t."clientinvoiceid",
+           e.compositestartdate, -- the storage's start and its last place (ClientInvoiceLine_Detail)
+           t."fromdate",
+           (SELECT x."invoicelinetypename" FROM dbo."invoicelinetype" x WHERE x."invoicelinetypeid" = t."invoicelinetypeid"),
+           t."itemqty",
+           coalesce(t."laststocklocationname", e.stocklocationname),
+           t."linepriceexcvat",
+           t."todate",
+           t."clientprice"
+    FROM dbo."clientinvoiceline" t JOIN dbo.ClientInvoiceLine_Detail($1) e ON e.clientinvoicelineid = t."clientinvoicelineid"
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    ORDER BY t."clientinvoicelineid"
+$$;
+
 -- Silos/ClientInvoiceLine_AssetActivity (a statement's activity CSV)
 CREATE TYPE dbo."usp_getclientinvoiceline_assetactivity_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "clientinvoiceid" integer, "dispatchorderno" integer, "failurecategoryname" text, "hazardgroupname" text, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer, "servicecontractname" text, "serviceitemfullname" text, "smartmetergroupname" text, "clientprice" numeric, "certificatenotext" text);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_assetactivity"("clientinvoiceid" integer DEFAULT NULL)
