@@ -97,11 +97,12 @@ Public Class ConveyorTests
     Shows(green, fields.AssetCheckInResponseTextBox)
     Dim checkIn = _dal.AssetCheckIn_List.Get(Date.Today, Date.Today).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
     Assert.Equal("Success", checkIn.Field(Of String)("ConveyorStatusName"))
-    RunSql(_db, "UPDATE dbo.SalesOrderLine SET LabelClientID = @p0 WHERE AssetSerialNo = @p1", client, serial) ' its label's client
+    RunSql(_db, "UPDATE dbo.SalesOrderLine SET LabelClientID = @p0, BadgeClientID = @p0 WHERE AssetSerialNo = @p1", client, serial) ' its label's and badge's client
     Dim onConveyor = _dal.SalesOrderLine_ConveyorList.Get().Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
     Assert.Equal(pallet, onConveyor.Field(Of String)("DeliveryPalletStockLocationName"))
     Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("ConsignmentClientName"))
     Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("LabelClientName"))
+    Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("BadgeClientName"))
     Assert.Equal(1, CInt(RunSql(_db, "SELECT AssetTypeID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial)))
     Assert.Equal("1 9 " & CStr(contract), CStr(RunSql(_db, "SELECT AssetTypeID || ' ' || AssetStatusID || ' ' || ServiceContractID FROM dbo.Asset WHERE AssetSerialNo = @p0", serial)))
     Assert.Equal("3", checkIn.Field(Of String)("LaneNo"))
@@ -161,9 +162,9 @@ Public Class ConveyorTests
   Public Sub StocktakeReSortSendsACageOnTheStocktakeToItsLane()
     Dim serial = "RSO" & Guid.NewGuid().ToString("N").Substring(0, 8)
     Dim cage = OrdersData.NewCage(_db)
-    Dim order = OrdersData.NewOrder(_db, "Re-sort client " & serial).SalesOrderID
-    OrdersData.CheckIn(_dal, order, cage, serial)
-    Dim totals = _dal.SalesOrderLine_CalcTotals.Execute(SalesOrderID:=order)
+    Dim order = OrdersData.NewOrder(_db, "Re-sort client " & serial)
+    OrdersData.CheckIn(_dal, order.SalesOrderID, cage, serial)
+    Dim totals = _dal.SalesOrderLine_CalcTotals.Execute(SalesOrderID:=order.SalesOrderID)
     Assert.True(totals.Success, totals.ErrorMessage)
     Dim stocktake = CInt(_dal.StockTake.Save(Nothing, Nothing, 2, Nothing).ReturnValue)
     Dim place = CInt(_dal.StocktakeStockLocation_StockCage.Save(stocktake, Nothing, cage).ReturnValue)
@@ -207,6 +208,14 @@ Public Class ConveyorTests
     api.ReSortAssetSerialNoTextBox.Value = serial
     logic.ConveyorLane_ByAssetSerialNo_PostButton_Click(Nothing, Nothing)
     Assert.Contains("""conveyorNo"": 3", CStr(api.ReSortResponseTextBox.Value))
+
+    ' Approved for dispatch, the cage's asset gives the refreshed cage its dispatch order (the grid's, and the Dispatch Pick cage's offer).
+    Dim dispatchOrder = CInt(_dal.DispatchOrder.Save("PO-1", order.ClientID, Nothing, Nothing, order.ClientID, Nothing, Nothing, True, 1, False, Nothing).ReturnValue)
+    Assert.True(_dal.SalesOrderLine_ApproveDispatch.Execute(CInt(RunSql(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial)), dispatchOrder, False).Success)
+    Assert.True(_dal.ConveyorOutput_Refresh.Execute().Success)
+    binder.Refresh_ConveyorOutputGrid()
+    Assert.Equal(dispatchOrder, fields.ConveyorOutputGrid.Data.Rows.Cast(Of DataRow)().Single().Field(Of Integer?)("DispatchOrderNo"))
+    Assert.Equal(dispatchOrder, _dal.ConveyorOutput_ByStockCageStockLocationID.Get(cageId).Data.Rows(0).Field(Of Integer)("DispatchOrderID"))
   End Sub
 
   ''' <summary>Conveyor Settings' Owner Lanes grid saves a new owner's lane (its Save reads the row's state columns).</summary>

@@ -146,14 +146,18 @@ Public Class HostsTests
     Return dal
   End Function
 
-  ''' <summary>Two repatriation lines: one waiting for the all-owner e-mail, one at the suggested-owner stage.</summary>
+  ''' <summary>Two repatriation lines: one waiting for the all-owner e-mail (badged by another client, labelled by its
+  ''' consignor, its asset's serial numbers checked in), one at the suggested-owner stage.</summary>
   Private Function AddRepatLines(suffix As String) As (Waiting As Integer, Other As Integer)
     Dim clientID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", "Consignor " & suffix))
+    Dim badgeID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", "Badge " & suffix))
+    Dim assetID = CInt(Scalar("INSERT INTO dbo.Asset (AssetSerialNo, ManufacturerSerialNo, ModuleSerialNo) VALUES (@p0, @p1, @p2) RETURNING AssetID",
+                              "WAIT" & suffix, "GUID" & suffix, "MOD" & suffix))
     Dim sql = "INSERT INTO dbo.SalesOrderLine (AssetSerialNo, AssetTypeName, ManufacturerName, AssetModelName, ManufactureYear, SalesOrderNo, " &
-              "CompositeDeliveryDate, ConsignmentClientID, IsRepatriation, RepatAssetStatusID) " &
-              "VALUES (@p0, 'Gas Meter', 'Maker', 'Model X', 2015, 4711, DATE '2024-03-01', @p1, true, @p2) RETURNING SalesOrderLineID"
-    Dim waiting = CInt(Scalar(sql, "WAIT" & suffix, clientID, RepatAssetStatus.AllOwnerEmailNotSent))
-    Dim other = CInt(Scalar(sql, "OTHER" & suffix, clientID, RepatAssetStatus.SuggestedOwnerEmailNotSent))
+              "CompositeDeliveryDate, ConsignmentClientID, IsRepatriation, RepatAssetStatusID, BadgeClientID, LabelClientID, AssetID) " &
+              "VALUES (@p0, 'Gas Meter', 'Maker', 'Model X', 2015, 4711, DATE '2024-03-01', @p1, true, @p2, @p3, @p1, nullif(@p4, 0)) RETURNING SalesOrderLineID"
+    Dim waiting = CInt(Scalar(sql, "WAIT" & suffix, clientID, RepatAssetStatus.AllOwnerEmailNotSent, badgeID, assetID))
+    Dim other = CInt(Scalar(sql, "OTHER" & suffix, clientID, RepatAssetStatus.SuggestedOwnerEmailNotSent, badgeID, 0))
     Return (waiting, other)
   End Function
 
@@ -205,6 +209,7 @@ Public Class HostsTests
     Assert.Contains("Serial No", csv)
     Assert.Contains("WAIT" & suffix, csv)
     Assert.Contains("Consignor " & suffix, csv)
+    Assert.Contains($"=""Badge {suffix}"",=""Consignor {suffix}"",=""GUID{suffix}"",=""MOD{suffix}""", csv) ' Badge, Label, GUID, Module Serial No
     Assert.DoesNotContain("OTHER" & suffix, csv)
 
     Assert.Equal(CInt(RepatAssetStatus.AllOwnerEmailSent), CInt(Scalar("SELECT RepatAssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lines.Waiting)))

@@ -251,6 +251,33 @@ Public Class SchedulerTests
   End Sub
 
   ''' <summary>
+  ''' AssetEvent_Refresh (788) and the Asset Events report (789) it feeds: the report uploaded to the reports SFTP server
+  ''' (RemoteServer 12) gives a dispatched line's Dispatched event its dispatch order's address, its Checked In event none.
+  ''' </summary>
+  <Fact>
+  Public Sub AssetEventsReportGivesADispatchedEventItsDispatchAddress()
+    Dim suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim dal = OpenDataLayer()
+    Dim clientID = CInt(Scalar("INSERT INTO dbo.Client (ClientName, IsActive) VALUES (@p0, true) RETURNING ClientID", "Receiver " & suffix))
+    Dim addressID = CInt(dal.Address.Save("7 Dock Road " & suffix, Nothing, Nothing, Nothing, Nothing, "HU1 1AA", "Hull").ReturnValue)
+    Dim dispatchOrder = CInt(dal.DispatchOrder.Save("PO-" & suffix, clientID, Nothing, Nothing, clientID, Nothing, addressID, True, 1, False, Nothing).ReturnValue)
+    Assert.True(dal.DispatchOrder_CalcTotals.Execute(dispatchOrder).Success)
+    Scalar("INSERT INTO dbo.SalesOrderLine (AssetSerialNo, CheckedInDate, DispatchOrderID, DispatchedDate) VALUES (@p0, current_date - 1, @p1, current_date)",
+           "EV" & suffix, dispatchOrder)
+    Scalar("UPDATE dbo.Config SET AssetEventFromDateTime = NULL")
+
+    For Each job In {DBScheduleJobDef.ExecProcAssetEventRefresh, DBScheduleJobDef.CustomAssetEventReportGenerator}
+      Dim result = JobManager.Execute(Nothing, job, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+      Assert.True(result.Result = EventStatus.Success, result.JobErrorMessage)
+    Next
+
+    Dim report = Directory.GetFiles(Path.Combine(_sftp.Dir, "files"), "Asset Events Report - *.csv", SearchOption.AllDirectories).OrderBy(Function(f) File.GetLastWriteTimeUtc(f)).Last()
+    Dim events = File.ReadAllLines(report).Where(Function(r) r.Contains("EV" & suffix)).ToList()
+    Assert.Contains("7 Dock Road " & suffix, events.Single(Function(r) r.Contains("Dispatched")))
+    Assert.DoesNotContain("7 Dock Road", events.Single(Function(r) r.Contains("Checked In")))
+  End Sub
+
+  ''' <summary>
   ''' SecurityRefresh (596) on PostgreSQL roles, run by the scheduler stand-in under its own login: a user with no
   ''' login gets one, joins its role's SQL role and is e-mailed a temporary password that logs in; an inactive
   ''' user's login is no longer a user of the database.

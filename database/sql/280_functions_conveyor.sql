@@ -327,7 +327,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_conveyorlist_row" LANGUAGE sql STABLE A
     SELECT (SELECT x."assetmatchtypename" FROM dbo."assetmatchtype" x WHERE x."assetmatchtypeid" = t."assetmatchtypeid"),
            t."assetmodelid", t."assetmodelname", t."assetserialno",
            (SELECT x."assetstatusname" FROM dbo."assetstatus" x WHERE x."assetstatusid" = t."assetstatusid"),
-           t."assettypeid", t."assettypename", t."badgeclientname", t."compositedeliverydate",
+           t."assettypeid", t."assettypename", (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."badgeclientid"), t."compositedeliverydate",
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."consignmentclientid"),
            (SELECT x."clientname" FROM dbo."client" x WHERE x."clientid" = t."labelclientid"), t."manufacturerid", t."manufacturername",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),

@@ -1,7 +1,7 @@
 -- Jobs that talk to outside hosts (SMTP, blob storage; RemoteServer rows of 011_seed_start.sql): the
 -- procedures they call, in their plainest working form. Defined here instead of 210_functions_silos.sql
--- (their generated definitions were taken out of it): usp_SaveFileRef, usp_GetSalesOrderLine_RepatAllOwnerEmailList,
--- usp_ProcessSalesOrderLine_RepatAllOwnerEmailSent.
+-- (their generated definitions were taken out of it): usp_SaveFileRef, usp_ProcessSalesOrderLine_RepatAllOwnerEmailSent
+-- (its list, usp_GetSalesOrderLine_RepatAllOwnerEmailList, is in 395 beside the list's recipients).
 
 -- Silos/FileRef.Save: a new FileRef's blob is named by its FileRefID (FileUploadHelper/BlobUploadHelper upload
 -- it as fileRefID.ToString()), so that is its FileStorageName, by which downloads, e-mail attachments
@@ -21,25 +21,6 @@ BEGIN
             FileSizeMB = $7, ClientID = $8 WHERE t.FileRefID = $4;
     END IF;
 END $$;
-
--- Silos/SalesOrderLine_RepatAllOwnerEmailList (job RepatAssetAllOwnersEmailer, DBScheduleJobDef 643): the
--- repatriation lines waiting for the all-owner (industry list) e-mail, RepatAssetStatus AllOwnerEmailNotSent
--- (4), not yet sent, with the names the CSV attachment shows.
-CREATE FUNCTION dbo.usp_GetSalesOrderLine_RepatAllOwnerEmailList()
-RETURNS TABLE (SalesOrderLineID integer, AssetSerialNo text, AssetTypeName text, ManufacturerName text,
-               AssetModelName text, ManufactureYear integer, BadgeClientName text, LabelClientName text,
-               ManufacturerSerialNo text, ModuleSerialNo text, CompositeDeliveryDate date, SalesOrderNo integer,
-               ConsignmentClientName text, OriginatorClientName text)
-LANGUAGE sql STABLE AS $$
-    SELECT l.SalesOrderLineID, l.AssetSerialNo, l.AssetTypeName, l.ManufacturerName, l.AssetModelName,
-           l.ManufactureYear, l.BadgeClientName, l.LabelClientName, l.ManufacturerSerialNo, l.ModuleSerialNo,
-           l.CompositeDeliveryDate, l.SalesOrderNo,
-           (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = l.ConsignmentClientID),
-           (SELECT c.ClientName FROM dbo.Client c WHERE c.ClientID = l.OriginatorClientID)
-    FROM dbo.SalesOrderLine l
-    WHERE l.RepatAssetStatusID = 4 AND l.RepatAllOwnerEmailSentDateTime IS NULL
-    ORDER BY l.SalesOrderLineID
-$$;
 
 -- Silos/SalesOrderLine_RepatAllOwnerEmailSent: the line's all-owner e-mail has gone (AllOwnerEmailSent, 5).
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_RepatAllOwnerEmailSent(SalesOrderLineID integer DEFAULT NULL)

@@ -133,7 +133,7 @@ BEGIN
     DELETE FROM dbo.AssetEvent;
     INSERT INTO dbo.AssetEvent (AssetEventTypeName, ProcessedDateTime, AssetSerialNo, AssetModelName, AssetTypeName, ConsignmentClientName,
                                 CompositeOwnerClientName, LocationName, ReturnReasonName, TrackingCode, DispatchOrderFullName, DispatchLoadNoText,
-                                THNReportModelGroupName)
+                                DispatchToFullAddress, THNReportModelGroupName)
     SELECT e.typename, e.at, l.AssetSerialNo,
            (SELECT m.AssetModelName FROM dbo.AssetModel m WHERE m.AssetModelID = l.AssetModelID),
            (SELECT t.AssetTypeName FROM dbo.AssetType t WHERE t.AssetTypeID = l.AssetTypeID),
@@ -143,6 +143,7 @@ BEGIN
            (SELECT r.ReturnReasonName FROM dbo.ReturnReason r WHERE r.ReturnReasonID = l.ReturnReasonID),
            l.TrackingCode, CASE WHEN e.typename = 'Dispatched' THEN l.DispatchOrderNoText END,
            CASE WHEN e.typename = 'Dispatched' THEN l.DispatchLoadID::text END,
+           (SELECT o.DispatchToFullAddress FROM dbo.DispatchOrder o WHERE o.DispatchOrderID = l.DispatchOrderID AND e.typename = 'Dispatched'),
            (SELECT g.ModelGroupName FROM dbo.ModelGroup g WHERE g.ModelGroupID = coalesce(l.ModelGroupID,
                 (SELECT a.ModelGroupID FROM dbo.Asset a WHERE a.AssetID = l.AssetID))) -- its model group, as the In Stock Asset rows
     FROM dbo.SalesOrderLine l

@@ -74,7 +74,7 @@ BEGIN
     DELETE FROM dbo.ConveyorOutput;
     INSERT INTO dbo.ConveyorOutput (ConveyorModeID, StockCageStockLocationID, FullStockCageStockLocationName, AssetCount, AssetModelName,
            AssetStatusName, AssetTypeName, ConsignmentClientName, OwnerClientName, ReturnReasonName, ServiceContractName, ModelGroupName,
-           FailureCategoryName, WorkflowTypeName, ConveyorLaneID, TrafficLightID)
+           FailureCategoryName, WorkflowTypeName, DispatchOrderID, DispatchOrderNo, ConveyorLaneID, TrafficLightID)
     SELECT m.ConveyorModeID, c.cage, (SELECT s.StockLocationName FROM dbo.StockLocation s WHERE s.StockLocationID = c.cage), c.assets,
            (SELECT x.AssetModelName FROM dbo.AssetModel x WHERE x.AssetModelID = c.modelid AND c.models = 1),
            (SELECT x.AssetStatusName FROM dbo.AssetStatus x WHERE x.AssetStatusID = c.statusid AND c.statuses = 1),
@@ -86,6 +86,8 @@ BEGIN
            (SELECT x.ModelGroupName FROM dbo.ModelGroup x WHERE x.ModelGroupID = c.groupid AND c.groups = 1),
            (SELECT x.FailureCategoryName FROM dbo.FailureCategory x WHERE x.FailureCategoryID = c.failureid AND c.failures = 1),
            (SELECT x.WorkflowTypeName FROM dbo.WorkflowType x WHERE x.WorkflowTypeID = c.workflowid AND c.workflows = 1),
+           CASE WHEN c.orders = 1 THEN c.orderid END,
+           (SELECT coalesce(x.DispatchOrderNo, x.DispatchOrderID) FROM dbo.DispatchOrder x WHERE x.DispatchOrderID = c.orderid AND c.orders = 1),
            (SELECT k.ConveyorLaneID FROM conveyoroutput_lanes k WHERE k.ConveyorModeID = m.ConveyorModeID AND k.StockCageStockLocationID = c.cage),
            2
     FROM dbo.ConveyorMode m
@@ -100,7 +102,8 @@ BEGIN
                        min(a.ServiceContractID) AS contractid, count(DISTINCT a.ServiceContractID) AS contracts,
                        min(a.ModelGroupID) AS groupid, count(DISTINCT a.ModelGroupID) AS groups,
                        min(a.FailureCategoryID) AS failureid, count(DISTINCT a.FailureCategoryID) AS failures,
-                       min(a.WorkflowTypeID) AS workflowid, count(DISTINCT a.WorkflowTypeID) AS workflows
+                       min(a.WorkflowTypeID) AS workflowid, count(DISTINCT a.WorkflowTypeID) AS workflows,
+                       min(a.DispatchOrderID) AS orderid, count(DISTINCT a.DispatchOrderID) AS orders
                 FROM dbo.Asset a WHERE a.IsInStock AND a.StockCageStockLocationID IS NOT NULL
                 GROUP BY a.StockCageStockLocationID) c
     WHERE m.IsConveyorOutput
@@ -125,6 +128,23 @@ $$;
 CREATE FUNCTION dbo.usp_SaveConveyorOutput(ConveyorLaneID integer DEFAULT NULL, INOUT ID integer DEFAULT NULL)
 LANGUAGE sql AS $$
     UPDATE dbo.ConveyorOutput t SET ConveyorLaneID = $1 WHERE t.ID = $2 RETURNING t.ID
+$$;
+
+-- Silos/SalesOrderLine_RepatAllOwnerEmailList (job RepatAssetAllOwnersEmailer, DBScheduleJobDef 643): the
+-- repatriation lines waiting for the all-owner (industry list) e-mail, RepatAssetStatus AllOwnerEmailNotSent
+-- (4), not yet sent, with the names and serial numbers the CSV attachment shows, as the repatriation list (322) gives them.
+CREATE FUNCTION dbo.usp_GetSalesOrderLine_RepatAllOwnerEmailList()
+RETURNS TABLE (SalesOrderLineID integer, AssetSerialNo text, AssetTypeName text, ManufacturerName text,
+               AssetModelName text, ManufactureYear integer, BadgeClientName text, LabelClientName text,
+               ManufacturerSerialNo text, ModuleSerialNo text, CompositeDeliveryDate date, SalesOrderNo integer,
+               ConsignmentClientName text, OriginatorClientName text)
+LANGUAGE sql STABLE AS $$
+    SELECT l.SalesOrderLineID, l.AssetSerialNo, l.AssetTypeName, l.ManufacturerName, l.AssetModelName,
+           l.ManufactureYear, l.BadgeClientName, l.LabelClientName, l.ManufacturerSerialNo, l.ModuleSerialNo,
+           l.CompositeDeliveryDate, l.SalesOrderNo, l.ConsignmentClientName, l.OriginatorClientName
+    FROM dbo.usp_GetSalesOrderLine_RepatList(RepatAssetStatusID => 4) l
+    WHERE l.RepatAllOwnerEmailSentDateTime IS NULL
+    ORDER BY l.SalesOrderLineID
 $$;
 
 -- Silos/RepatAssetAllOwner_RecipientList (job 643, the industry list): the list's own rows (RepatAssetAllOwner), the
