@@ -215,7 +215,7 @@ Public Class ConveyorTests
     Assert.True(_dal.ConveyorOutput_Refresh.Execute().Success)
     binder.Refresh_ConveyorOutputGrid()
     Assert.Equal(dispatchOrder, fields.ConveyorOutputGrid.Data.Rows.Cast(Of DataRow)().Single().Field(Of Integer?)("DispatchOrderNo"))
-    Assert.Equal(dispatchOrder, _dal.ConveyorOutput_ByStockCageStockLocationID.Get(cageId).Data.Rows(0).Field(Of Integer)("DispatchOrderID"))
+    Assert.Equal(dispatchOrder, _dal.ConveyorOutput_ByStockCageStockLocationID.Get(cageId).Data.AsEnumerable().Single().Field(Of Integer)("DispatchOrderID"))
   End Sub
 
   ''' <summary>Conveyor Settings' Owner Lanes grid saves a new owner's lane (its Save reads the row's state columns).</summary>

@@ -30,14 +30,14 @@ RETURNS SETOF dbo."usp_getconveyormode_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."conveyormodeid"
 $$;
 
--- Conveyor Settings' Dispatch Order: the dispatch orders of a stock cage's output rows, with their numbers.
+-- Conveyor Settings' Dispatch Order: the dispatch order of a stock cage's Dispatch Pick (4) output row, with its number.
 CREATE TYPE dbo."usp_getconveyoroutput_bystockcagestocklocationid_row" AS ("dispatchorderid" integer, "dispatchorderno" integer, "stockcagestocklocationid" integer);
 CREATE FUNCTION dbo."usp_getconveyoroutput_bystockcagestocklocationid"("stockcagestocklocationid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getconveyoroutput_bystockcagestocklocationid_row" LANGUAGE sql STABLE AS $$
     SELECT t."dispatchorderid", coalesce(d."dispatchorderno", d."dispatchorderid"), t."stockcagestocklocationid"
     FROM dbo."conveyoroutput" t
     JOIN dbo."dispatchorder" d ON d."dispatchorderid" = t."dispatchorderid"
-    WHERE t."stockcagestocklocationid" = $1
+    WHERE t."stockcagestocklocationid" = $1 AND t."conveyormodeid" = 4
     ORDER BY t."conveyoroutputid"
 $$;
 
