@@ -141,6 +141,19 @@ Public Class SecurityScreensTests
     WaitUntil(Function() UserNames().Contains(name), "the new user")
     Dim user = APSV.DataLayer.DBUser_ByUserName.Get($"GALROREN_{name}")
     Assert.True(user.Success AndAlso user.IsSingleRow, user.ExtendedErrorMessage)
+
+    ' Made inactive in the editor: the security job that keeps the login's role memberships in step with Active is queued.
+    Dim queued = Function() CInt(RunSql(_db, "SELECT count(*) FROM dbo.DBScheduleJobQueue q JOIN dbo.DBScheduleJob j ON j.JobID = q.JobID WHERE j.JobDefID = 596"))
+    Dim before = queued()
+    fields = OpenDialog(Of GALROREN.Main.Screens.DBUser.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.DBUser.Editor.Configuration), New GALROREN.Main.Screens.DBUser.Editor.SpawnParameters With {
+                                                                     .DBUserID = user.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.DBUser_ByUserName.Fields.DBUSERID)}))
+    dialog = App.MainForm.CurrentDialog
+    OnUI(dialog, Function()
+                   fields.IsActiveCheckBox.IsChecked = False
+                   Return True
+                 End Function)
+    Press(dialog, fields.MainSaveButton)
+    WaitUntil(Function() queued() > before, "the security job")
   End Sub
 
   ''' <summary>The User editor of an Admin user shows the user's own role, so its required role is filled.</summary>

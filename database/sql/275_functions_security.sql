@@ -2,8 +2,8 @@
 -- hand because a user is also a database login (110_permissions.sql, fn_DBUserLoginName). A new user
 -- gets that login with a temporary password, as a password reset gives one (to be changed at the first
 -- login) and waits for its email, which the security job (596, queued here) sends from DBUser.TemporaryPassword,
--- as for an admin's password reset. Messages starting with '*'
--- are the screen's validation messages.
+-- as for an admin's password reset. A change of Active or User Role queues that job too, which keeps the
+-- login's role memberships in step. Messages starting with '*' are the screen's validation messages.
 
 CREATE FUNCTION dbo.usp_Permissions_SaveDBUser(INOUT DBUserID integer DEFAULT NULL, DisplayName text DEFAULT NULL,
         EmailAddress text DEFAULT NULL, IsActive boolean DEFAULT true, OfficePhone text DEFAULT NULL,
@@ -40,6 +40,11 @@ BEGIN
         IF EXISTS (SELECT 1 FROM dbo.DBUser u WHERE u.DBUserID = usp_Permissions_SaveDBUser.DBUserID
                    AND lower(u.UserName) <> lower(trim(usp_Permissions_SaveDBUser.UserName))) THEN
             RAISE EXCEPTION '*The Username of a saved user cannot be changed';
+        END IF;
+        IF EXISTS (SELECT 1 FROM dbo.DBUser u WHERE u.DBUserID = usp_Permissions_SaveDBUser.DBUserID
+                   AND (u.IsActive IS DISTINCT FROM coalesce(usp_Permissions_SaveDBUser.IsActive, true)
+                        OR u.UserRoleID IS DISTINCT FROM usp_Permissions_SaveDBUser.UserRoleID)) THEN
+            PERFORM dbo.usp_System_ProcessDBSchedule_Immediate(596);
         END IF;
         UPDATE dbo.DBUser AS u SET DisplayName = usp_Permissions_SaveDBUser.DisplayName,
             UserInitials = usp_Permissions_SaveDBUser.UserInitials, EmailAddress = usp_Permissions_SaveDBUser.EmailAddress,
