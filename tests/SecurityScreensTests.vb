@@ -229,6 +229,8 @@ Public Class SecurityScreensTests
                 End Function)
     Press(_form, screen.GridSaveButton)
     WaitUntil(Function() APSV.DataLayer.ReturnReason.Get().Data.AsEnumerable().Any(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME) = typed), "the saved reason")
+    ' The seeded Unknown is active, so a new packet (Asset Pre Check In's Add Packet) is offered it.
+    Assert.Contains("Unknown", APSV.DataLayer.ReturnReason.Get(True).Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)))
   End Sub
 
   ''' <summary>Manufacturer Models: Cancel with a half-entered new row (an asset type chosen, the model next) drops the row

@@ -347,8 +347,9 @@ INSERT INTO dbo."reporttype" ("reporttypeid", "reporttypename") VALUES
 ON CONFLICT ("reporttypeid") DO NOTHING;
 DO $$ BEGIN PERFORM setval(pg_get_serial_sequence('dbo."reporttype"', 'reporttypeid'), (SELECT max("reporttypeid") FROM dbo."reporttype")); END $$;
 
-INSERT INTO dbo."returnreason" ("returnreasonid", "returnreasonname") VALUES
-    (3, 'Unknown')
+-- Unknown (Enums.ReturnReason.Unknown) is offered wherever a reason is chosen; Return Reasons locks its name and Active.
+INSERT INTO dbo."returnreason" ("returnreasonid", "returnreasonname", "isactive") VALUES
+    (3, 'Unknown', true)
 ON CONFLICT ("returnreasonid") DO NOTHING;
 DO $$ BEGIN PERFORM setval(pg_get_serial_sequence('dbo."returnreason"', 'returnreasonid'), (SELECT max("returnreasonid") FROM dbo."returnreason")); END $$;
 
