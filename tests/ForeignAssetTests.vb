@@ -160,7 +160,11 @@ Public Class ForeignAssetTests
     Dim statuses = Function(consignment As Boolean) dal.ForeignAssetStatus.Get(consignment, Not consignment).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("FOREIGNASSETSTATUSNAME")).ToArray()
     Assert.Equal({"Consignment Email Not Sent", "Consignment Email Sent", "Consignment Import In Progress", "Consignment Decision In Progress"}, statuses(True))
     Assert.Equal("Originator Email Not Sent", statuses(False).First())
-    Assert.Equal("LIB2-" & tag, dal.SalesOrderLine_ForeignAssetDecisionReviewList.Get(ConsignmentClientID:=client, ForeignAssetDecisionID:=3).Data.Rows.Cast(Of DataRow)().Single().Field(Of String)("ASSETSERIALNO"))
+    Dim reviewed = dal.SalesOrderLine_ForeignAssetDecisionReviewList.Get(ConsignmentClientID:=client, ForeignAssetDecisionID:=3).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal("LIB2-" & tag, reviewed.Field(Of String)("ASSETSERIALNO"))
+    ' its "Foreign Decision By": who decided and when, not the decision
+    Assert.Contains(Date.Now.ToString("dd/MM/yyyy"), reviewed.Field(Of String)("DECISIONTEXT"))
+    Assert.DoesNotContain("Foreign", reviewed.Field(Of String)("DECISIONTEXT"))
   End Sub
 
   ''' <summary>

@@ -59,6 +59,7 @@ BEGIN
     UPDATE dbo.salesorderline l SET foreignassetdecisionid = $5, foreignassetactiontextid = $4,
         foreignassetdecisiondate = current_date, foreignassetdecisiondatetime = localtimestamp,
         foreignassetdecisionbyuid = dbo.CurrentDBUserID(), islastforeignassetdecision = true,
+        decisiontext = dbo.SavedByText(), -- Foreign Decision By: who decided and when
         assetmodelid = coalesce($1, l.assetmodelid), assettypeid = coalesce($2, l.assettypeid),
         servicecontractid = coalesce($7, l.servicecontractid), suggestedownerclientid = coalesce($8, l.suggestedownerclientid),
         -- Foreign Asset Confirmed (3) goes to the originator's e-mail; Owned By Consignment Client (1) and Repatriation (2)

@@ -93,7 +93,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_foreignassetdecisionreviewlist_row" LAN
            a.assetstatusid, (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = a.assetstatusid),
            t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
            t.consignmentclientid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid),
-           d.foreignassetdecisionname, t.foreignassetactiontext, t.foreignassetdecisionbyuid, t.foreignassetdecisiondate,
+           t.decisiontext, t.foreignassetactiontext, t.foreignassetdecisionbyuid, t.foreignassetdecisiondate,
            t.foreignassetdecisionid, d.foreignassetdecisionname, t.islastforeignassetdecision, t.locationid, t.salesorderlineid,
            t.servicecontractid, (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid),
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.suggestedownerclientid), t.trafficlightid,
