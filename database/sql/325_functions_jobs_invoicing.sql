@@ -95,7 +95,7 @@ $$;
 CREATE TYPE dbo."usp_getcontact_invoicerecipientlist_row" AS ("clientid" integer, "contactname" text, "emailaddress" text, "iscc" boolean);
 CREATE FUNCTION dbo.usp_GetContact_InvoiceRecipientList(ClientID integer DEFAULT NULL)
 RETURNS SETOF dbo.usp_getcontact_invoicerecipientlist_row LANGUAGE sql STABLE AS $$
-    SELECT k.ClientID, k.ContactName, k.EmailAddress, coalesce(k.IsCC, false)
+    SELECT k.ClientID, coalesce(k.ContactName, trim(coalesce(k.FirstName, '') || ' ' || coalesce(k.LastName, ''))), k.EmailAddress, coalesce(k.IsCC, false)
     FROM dbo.Contact k
     WHERE ($1 IS NULL OR k.ClientID = $1) AND k.IsInvoiceRecipient AND k.IsActive AND k.EmailAddress IS NOT NULL
     ORDER BY k.ContactID
@@ -106,7 +106,8 @@ $$;
 CREATE TYPE dbo."usp_getcontact_statementapprovalcontactlist_row" AS ("clientid" integer, "contactname" text, "emailaddress" text, "iscc" boolean, "isstatementapprovalexceeded" boolean);
 CREATE FUNCTION dbo.usp_GetContact_StatementApprovalContactList(ClientID integer DEFAULT NULL, IsStatementApprovalExceeded boolean DEFAULT NULL)
 RETURNS SETOF dbo.usp_getcontact_statementapprovalcontactlist_row LANGUAGE sql STABLE AS $$
-    SELECT k.ClientID, k.ContactName, k.EmailAddress, coalesce(k.IsCC, false), coalesce(k.IsStatementApprovalExceeded, false)
+    SELECT k.ClientID, coalesce(k.ContactName, trim(coalesce(k.FirstName, '') || ' ' || coalesce(k.LastName, ''))), k.EmailAddress, coalesce(k.IsCC, false),
+           coalesce(k.IsStatementApprovalExceeded, false)
     FROM dbo.Contact k
     WHERE ($1 IS NULL OR k.ClientID = $1) AND k.IsStatementApprovalRecipient AND k.IsActive AND k.EmailAddress IS NOT NULL
       AND ($2 IS NULL OR coalesce(k.IsStatementApprovalExceeded, false) = $2)

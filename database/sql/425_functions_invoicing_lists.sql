@@ -9,7 +9,8 @@ UPDATE dbo.invoicelinetype t SET serviceitemtypeid = CASE WHEN t.invoicelinetype
 WHERE t.serviceitemtypeid IS NULL;
 
 -- A client price's reference (the Client Price drop-downs) names its line type and what it is for; a Cost Plus Basis line
--- type is priced by mark-up (002 Enums InvoicePriceBasis.CostPlus). Kept with the row by its save.
+-- type is priced by mark-up (002 Enums InvoicePriceBasis.CostPlus), a monthly one per month, a pallet or kilogram one per
+-- item, the rest per asset (its price basis, Client Prices' Pricing Description). Kept with the row by its save.
 CREATE FUNCTION dbo.ClientPrice_SetNames(ClientPriceID integer)
 RETURNS void LANGUAGE sql AS $$
     UPDATE dbo.clientprice t SET
@@ -19,6 +20,8 @@ RETURNS void LANGUAGE sql AS $$
                                    (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = t.hazardgroupid),
                                    (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = t.smartmetergroupid)),
         iscostplus = t.invoicelinetypeid IN (54, 55), isnotcostplus = t.invoicelinetypeid NOT IN (54, 55),
+        invoicepricebasisname = CASE WHEN t.invoicelinetypeid IN (54, 55) THEN 'Cost Plus' WHEN t.invoicelinetypeid IN (44, 45, 61, 62) THEN 'Per Month'
+                                     WHEN t.invoicelinetypeid IN (27, 47, 48, 50, 51, 64, 65) THEN 'Per Item' ELSE 'Per Asset' END,
         hassmartmetergroup = t.smartmetergroupid IS NOT NULL
     WHERE $1 IS NULL OR t.clientpriceid = $1
 $$;
@@ -370,14 +373,15 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
     SELECT t.assetid, t.assetmodelid, (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.assetmodelid),
            t.assetserialno, t.assettypeid, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
            t.clientid, t.clientinvoicelineid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.clientid),
-           t.clientpriceid, t.clientpriceref, t.compositeenddate, t.compositestartdate, t.dispatchloadid, t.dispatchorderno,
+           t.clientpriceid, t.clientpriceref, e.compositeenddate, e.compositestartdate, t.dispatchloadid, e.dispatchorderno,
            e.failurecode, t.fromdate, t.hazardgroupid, (SELECT x.hazardgroupname FROM dbo.hazardgroup x WHERE x.hazardgroupid = t.hazardgroupid),
            t.invoicelinetypeid, (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid),
-           t.itemqty, t.noofdays, t.processeddate, t.processeddatetime, t.salesorderid, t.salesorderno, t.servicecontractid,
-           (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid),
+           t.itemqty, e.noofdays, t.processeddate, t.processeddatetime, t.salesorderid, t.salesorderno, e.servicecontractid,
+           (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = e.servicecontractid),
            e.serviceitemname, t.smartmetergroupid,
            (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = t.smartmetergroupid),
-           t.todate, t.trafficlightid, t.certificateno, t.dispatchloadno, t.stocklocationname, t.isassetactivity, t.isassetstorage,
+           t.todate, t.trafficlightid, e.certificateno, e.dispatchloadno, e.stocklocationname, t.isassetactivity,
+           t.isassetstorage OR t.invoicelinetypeid IN (46, 49, 63, 66), -- Storage Per Asset ...
            coalesce(t.isallresortandpalletisation, t.invoicelinetypeid IN (30, 31, 32, 60)), -- Resort And Palletisation For ...
            t.clientinvoiceid, t.destructioncertificateid, t.stocktakeref, t.clientinvoiceid,
            coalesce(t.istransportinboundcostplusbasis, t.invoicelinetypeid = 54), coalesce(t.istransportoutboundcostplusbasis, t.invoicelinetypeid = 55),
@@ -387,22 +391,22 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
            NOT coalesce(t.hasclientprice, false), t.clientinvoicegroupid,
            (SELECT x.clientinvoicegroupname FROM dbo.clientinvoicegroup x WHERE x.clientinvoicegroupid = t.clientinvoicegroupid),
            t.clientprice, t.linepriceexcvat
-    FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($16) e ON e.clientinvoicelineid = t.clientinvoicelineid -- its service step and critical failure code
+    FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($16) e ON e.clientinvoicelineid = t.clientinvoicelineid -- what its asset's rows hold
     WHERE ($1 IS NULL OR t.assetmodelid = $1)
       AND ($2 IS NULL OR upper(t.assetserialno) = upper($2))
       AND ($3 IS NULL OR t.assettypeid = $3)
       AND ($4 IS NULL OR t.clientid = $4)
       AND ($5 IS NULL OR t.clientpriceid = $5)
-      AND ($6 IS NULL OR t.dispatchorderno = $6)
+      AND ($6 IS NULL OR e.dispatchorderno = $6)
       AND ($7 IS NULL OR t.hazardgroupid = $7)
       AND ($8 IS NULL OR t.invoicelinetypeid = $8)
       AND ($9 IS NULL OR t.processeddate = $9)
       AND ($10 IS NULL OR t.salesorderid = $10)
-      AND ($11 IS NULL OR t.servicecontractid = $11)
+      AND ($11 IS NULL OR e.servicecontractid = $11)
       AND ($12 IS NULL OR t.smartmetergroupid = $12)
-      AND ($13 IS NULL OR t.certificateno = $13)
-      AND ($14 IS NULL OR t.dispatchloadno = $14)
-      AND ($15 IS NULL OR upper(t.stocklocationname) = upper($15))
+      AND ($13 IS NULL OR e.certificateno = $13)
+      AND ($14 IS NULL OR e.dispatchloadno = $14)
+      AND ($15 IS NULL OR upper(e.stocklocationname) = upper($15))
       AND ($16 IS NULL OR t.clientinvoiceid = $16)
       AND ($17 IS NULL OR t.hazardousbatteryconsignmentclientid = $17)
       AND (NOT coalesce($18, false) OR coalesce(t.hasclientprice, false))
@@ -411,7 +415,8 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
     ORDER BY t.clientinvoicelineid
 $$;
 
--- Silos/ClientInvoiceLine_PalletStorage
+-- Silos/ClientInvoiceLine_PalletStorage: the statement's Storage Per Pallet lines (per week or month, and their hazardous
+-- battery ones; as usp_GetClientInvoice_List's HasPalletStorage).
 CREATE TYPE dbo."usp_getclientinvoiceline_palletstorage_row" AS ("clientinvoiceid" integer, "compositestartdate" date, "fromdate" date, "invoicelinetypename" text, "itemqty" integer, "laststocklocationname" text, "linepriceexcvat" numeric, "todate" date, "clientprice" numeric);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_palletstorage"("clientinvoiceid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoiceline_palletstorage_row" LANGUAGE sql STABLE AS $$
@@ -425,7 +430,7 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_palletstorage_row" LANGUAGE sql STAB
            t."todate",
            t."clientprice"
     FROM dbo."clientinvoiceline" t JOIN dbo.ClientInvoiceLine_Detail($1) e ON e.clientinvoicelineid = t."clientinvoicelineid"
-    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1) AND t."invoicelinetypeid" IN (47, 50, 64, 65)
     ORDER BY t."clientinvoicelineid"
 $$;
 
@@ -457,14 +462,20 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_assetstorage_row" LANGUAGE sql STABL
     ORDER BY t.clientinvoicelineid
 $$;
 
--- Silos/ClientInvoiceLine_CostPlusTransport (a statement's transport CSV)
+-- Silos/ClientInvoiceLine_CostPlusTransport (a statement's transport CSV): its Transport Cost Plus Basis lines, each with
+-- its cost: an inbound line's consignment order's transport cost, an outbound line's on its dispatch load (the load order's).
 CREATE TYPE dbo."usp_getclientinvoiceline_costplustransport_row" AS ("clientinvoiceid" integer, "dispatchloadno" integer, "dispatchorderno" integer, "invoicelinetypename" text, "itemcost" numeric, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_costplustransport"("clientinvoiceid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoiceline_costplustransport_row" LANGUAGE sql STABLE AS $$
     SELECT t.clientinvoiceid, e.dispatchloadno, e.dispatchorderno,
-           (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid), t.itemcost,
+           (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid),
+           coalesce(t.itemcost, CASE WHEN t.invoicelinetypeid = 54 THEN (SELECT x.transportcost FROM dbo.salesorder x WHERE x.salesorderid = t.salesorderid)
+                                     ELSE (SELECT sum(x.transportcost) FROM dbo.dispatchloadorder x JOIN dbo.dispatchload d ON d.dispatchloadid = x.dispatchloadid
+                                           JOIN dbo.dispatchorder o ON o.dispatchorderid = x.dispatchorderid
+                                           WHERE d.dispatchloadno = e.dispatchloadno AND (e.dispatchorderno IS NULL OR o.dispatchorderno = e.dispatchorderno)) END),
            t.itemqty, t.linepriceexcvat, t.processeddate, t.salesorderno
     FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($1) e ON e.clientinvoicelineid = t.clientinvoicelineid
+    WHERE t.invoicelinetypeid IN (54, 55)
     ORDER BY t.clientinvoicelineid
 $$;
 
