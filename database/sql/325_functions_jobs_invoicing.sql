@@ -45,9 +45,10 @@ RETURNS SETOF dbo."usp_getclientinvoice_list_row" LANGUAGE sql STABLE AS $$
     FROM dbo."clientinvoice" t
     -- the kinds of line it holds, each of which the invoice file job exports: by the line's flags, the monthly fees and pallet
     -- storage by their line types (45 Monthly Fees, 61 Monthly Credit, 62 Monthly Insurance Premium; 47, 50, 64, 65 Storage Per Pallet;
-    -- 54, 55 Transport Cost Plus Basis, as usp_GetClientInvoiceLine)
-    CROSS JOIN LATERAL (SELECT coalesce(bool_or(l."isassetactivity"), false) AS assetactivity, coalesce(bool_or(l."isassetstorage"), false) AS assetstorage,
-                               coalesce(bool_or(coalesce(l."istransportinboundcostplusbasis" OR l."istransportoutboundcostplusbasis", l."invoicelinetypeid" IN (54, 55))), false) AS costplustransport,
+    -- 46, 49, 63, 66 Storage Per Asset and 54, 55 Transport Cost Plus Basis also, as usp_GetClientInvoiceLine)
+    CROSS JOIN LATERAL (SELECT coalesce(bool_or(l."isassetactivity"), false) AS assetactivity,
+                               coalesce(bool_or(l."isassetstorage" OR l."invoicelinetypeid" IN (46, 49, 63, 66)), false) AS assetstorage,
+                               coalesce(bool_or(l."istransportinboundcostplusbasis" OR l."istransportoutboundcostplusbasis" OR l."invoicelinetypeid" IN (54, 55)), false) AS costplustransport,
                                coalesce(bool_or(l."invoicelinetypeid" IN (45, 61, 62)), false) AS monthlyfee,
                                coalesce(bool_or(l."invoicelinetypeid" IN (47, 50, 64, 65)), false) AS palletstorage,
                                coalesce(bool_or(l."istonnedestroyed"), false) AS tonnedestroyed

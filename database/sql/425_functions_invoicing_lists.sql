@@ -382,9 +382,9 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_row" LANGUAGE sql STABLE AS $$
            (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = t.smartmetergroupid),
            t.todate, t.trafficlightid, e.certificateno, e.dispatchloadno, e.stocklocationname, t.isassetactivity,
            t.isassetstorage OR t.invoicelinetypeid IN (46, 49, 63, 66), -- Storage Per Asset ...
-           coalesce(t.isallresortandpalletisation, t.invoicelinetypeid IN (30, 31, 32, 60)), -- Resort And Palletisation For ...
+           t.isallresortandpalletisation OR t.invoicelinetypeid IN (30, 31, 32, 60), -- Resort And Palletisation For ...
            t.clientinvoiceid, t.destructioncertificateid, t.stocktakeref, t.clientinvoiceid,
-           coalesce(t.istransportinboundcostplusbasis, t.invoicelinetypeid = 54), coalesce(t.istransportoutboundcostplusbasis, t.invoicelinetypeid = 55),
+           t.istransportinboundcostplusbasis OR t.invoicelinetypeid = 54, t.istransportoutboundcostplusbasis OR t.invoicelinetypeid = 55,
            t.invoiceref, t.hazardousbatteryconsignmentclientid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.hazardousbatteryconsignmentclientid),
            coalesce(t.clientinvoicelinestatusname, 'Missing Prices'), t.istonnedestroyed, coalesce(t.hasclientprice, false),
@@ -450,7 +450,8 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_assetactivity_row" LANGUAGE sql STAB
     ORDER BY t.clientinvoicelineid
 $$;
 
--- Silos/ClientInvoiceLine_AssetStorage (a statement's storage CSV)
+-- Silos/ClientInvoiceLine_AssetStorage (a statement's storage CSV): its Storage Per Asset lines (as usp_GetClientInvoiceLine's
+-- IsAssetStorage) and its RHD ones (its Apply RH&D column).
 CREATE TYPE dbo."usp_getclientinvoiceline_assetstorage_row" AS ("assetserialno" text, "clientinvoiceid" integer, "compositeenddate" date, "compositestartdate" date, "fromdate" date, "invoicelinetypename" text, "isrhd" boolean, "itemqty" integer, "laststocklocationname" text, "linepriceexcvat" numeric, "noofdays" integer, "todate" date, "clientprice" numeric, "lastassetstatusname" text, "ishazardousbatteryanddestructionapproved" boolean);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_assetstorage"("clientinvoiceid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoiceline_assetstorage_row" LANGUAGE sql STABLE AS $$
@@ -459,6 +460,7 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_assetstorage_row" LANGUAGE sql STABL
            e.stocklocationname, t.linepriceexcvat, e.noofdays, t.todate, t.clientprice, e.lastassetstatusname,
            e.ishazardousbatteryanddestructionapproved
     FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($1) e ON e.clientinvoicelineid = t.clientinvoicelineid
+    WHERE t.invoicelinetypeid IN (46, 49, 63, 66) OR e.isrhd
     ORDER BY t.clientinvoicelineid
 $$;
 
