@@ -321,6 +321,46 @@ Public Class InvoicingTests
   End Sub
 
   ''' <summary>
+  ''' Invoiceable Activity's breakdown shows an invoice line's contract, storage dates and days and place as its asset's rows hold
+  ''' them, and its Service Contract and Stock Item Ref filters find it; a Storage Per Asset line links to the asset's storage. The
+  ''' statement's files follow its kinds of line: the pallet storage, asset storage and cost plus transport exports each hold their
+  ''' own lines, the cost plus one with its order's transport cost.
+  ''' </summary>
+  <Fact>
+  Public Sub BreakdownShowsWhatTheAssetHoldsAndEachStatementExportKeepsToItsLines()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Storage client")
+    Dim cage = NewCage(_db)
+    CheckIn(dal, order.SalesOrderID, cage, "STORE-1")
+    Dim contractId = CInt(OrdersData.Scalar(_db, "INSERT INTO dbo.ServiceContract (ClientID, ServiceContractName, AssetTypeID) VALUES (@p0, 'STORE-SC', 1) RETURNING ServiceContractID", order.ClientID))
+    OrdersData.Scalar(_db, "UPDATE dbo.Asset SET ServiceContractID = @p0 WHERE AssetSerialNo = 'STORE-1'", contractId)
+    OrdersData.Scalar(_db, "UPDATE dbo.SalesOrder SET TransportCost = 250 WHERE SalesOrderID = @p0", order.SalesOrderID)
+    ' a Storage Per Pallet Per Week, a Storage Per Asset Per Week and a Transport Inbound Cost Plus Basis line of the order
+    OrdersData.Scalar(_db, "INSERT INTO dbo.ClientInvoiceLine (ClientID, SalesOrderID, AssetID, InvoiceLineTypeID, ItemQty, ProcessedDate, FromDate, ToDate, LastStockLocationName) " &
+                           "SELECT @p0, @p1, CASE WHEN t = 46 THEN (SELECT AssetID FROM dbo.Asset WHERE AssetSerialNo = 'STORE-1') END, t, 1, current_date, current_date - 6, current_date, @p2 FROM unnest(ARRAY[47, 46, 54]) t", order.ClientID, order.SalesOrderID, cage)
+    Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
+    Assert.True(dal.ClientPriceItem.Save(5D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, 38, Nothing).Success)
+    Assert.True(dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing).Success)
+    Dim invoiceId = CInt(OrdersData.Scalar(_db, "SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID))
+
+    Dim activity = dal.ClientInvoiceLine.Get(ClientInvoiceID:=invoiceId, InvoiceLineTypeID:=38).Data.Rows(0)
+    Assert.Equal({"STORE-SC", cage}, {activity.Field(Of String)("SERVICECONTRACTNAME"), activity.Field(Of String)("STOCKLOCATIONNAME")})
+    Assert.Equal({Date.Today, Date.Today}, {activity.Field(Of Date)("COMPOSITESTARTDATE"), activity.Field(Of Date)("COMPOSITEENDDATE")})
+    Assert.Equal(1, activity.Field(Of Integer)("NOOFDAYS"))
+    Dim found = dal.ClientInvoiceLine.Get(ServiceContractID:=contractId, StockLocationName:=cage.ToLower()).Data.AsEnumerable().ToList()
+    Assert.Equal({46, 38}, found.Select(Function(r) r.Field(Of Integer)("INVOICELINETYPEID")))
+    Assert.Equal({True, False}, found.Select(Function(r) r.Field(Of Boolean)("ISASSETSTORAGE")))
+
+    dal.ExpireAllCache()
+    Dim statement = dal.ClientInvoice_List.Get(ClientID:=order.ClientID).Data.Rows(0)
+    Assert.Equal({True, True, True}, {"HASPALLETSTORAGE", "HASASSETSTORAGE", "HASCOSTPLUSTRANSPORT"}.Select(Function(c) statement.Field(Of Boolean)(c)))
+    Dim pallet = dal.ClientInvoiceLine_PalletStorage.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal({"Storage Per Pallet Per Week", cage}, {pallet.Field(Of String)("INVOICELINETYPENAME"), pallet.Field(Of String)("LASTSTOCKLOCATIONNAME")})
+    Assert.Equal({"Storage Per Asset Per Week"}, dal.ClientInvoiceLine_AssetStorage.Get(invoiceId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("INVOICELINETYPENAME")))
+    Assert.Equal(250D, dal.ClientInvoiceLine_CostPlusTransport.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single().Field(Of Decimal)("ITEMCOST"))
+  End Sub
+
+  ''' <summary>
   ''' Client Statements/Invoices: a confirmed statement is past its approval warning after its client's days; an approved statement is complete and is the invoice, due after its client's credit days
   ''' with its client's footer and frequency; its journal holds its own amounts by nominal code; its lines are no longer
   ''' of a future version; an approval warning e-mail is listed with its type and when it went; the statement picker finds
@@ -362,6 +402,10 @@ Public Class InvoicingTests
     Assert.Equal("Statement Approval Warning", email.Field(Of String)("ClientInvoiceEmailTypeName"))
     Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), email.Field(Of String)("SentText"))
     Assert.Equal({invoiceId}, dal.ClientInvoice_Search.Get("Invoiced client").Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("ClientInvoiceID")))
+    ' the invoice and approval e-mails name their recipient, saved by first and last name
+    Assert.True(dal.Contact.Save(Nothing, clientId, Nothing, Nothing, "ann@example.com", Nothing, "Ann", True, True, "Smith", Nothing, Nothing, Nothing, Nothing, Nothing, False, False, False, False, False, True, True).Success)
+    Assert.Equal({"Ann Smith", "Ann Smith"}, {dal.Contact_InvoiceRecipientList.Get(clientId).GetSingleValue(Of String)("CONTACTNAME"),
+                                              dal.Contact_StatementApprovalContactList.Get(clientId).GetSingleValue(Of String)("CONTACTNAME")})
   End Sub
 
   ''' <summary>Data Admin &gt; VAT Rates: a rate runs to the day before the next one starts, the one in force today is Current,
@@ -398,6 +442,11 @@ Public Class InvoicingTests
     Assert.Equal("Transport Inbound Cost Plus Basis", price.Field(Of String)("ClientPriceRef"))
     Assert.Equal({True, False}, {price.Field(Of Boolean)("IsCostPlus"), price.Field(Of Boolean)("IsNotCostPlus")})
     Assert.Equal("Transport Inbound Cost Plus Basis", dal.ClientPrice_SimpleList.Get(ClientID:=clientId).Data.Rows(0).Field(Of String)("ClientPriceRef"))
+    ' Client Prices (its export's Pricing Description) names each price's basis
+    dal.ClientPrice.Save(Nothing, Nothing, clientId, Nothing, Nothing, 47, Nothing)
+    dal.ClientPrice.Save(Nothing, Nothing, clientId, Nothing, Nothing, 45, Nothing)
+    dal.ClientPrice.Save(Nothing, Nothing, clientId, Nothing, Nothing, 38, Nothing)
+    Assert.Equal({"Cost Plus", "Per Item", "Per Month", "Per Asset"}, dal.ClientPrice_List.Get(ClientID:=clientId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("InvoicePriceBasisName")))
   End Sub
 
   ''' <summary>Debit &amp; Credit Line Types: a new type goes last in its invoice type's order with who saved it; the ^
