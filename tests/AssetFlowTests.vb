@@ -300,14 +300,21 @@ Public Class AssetFlowTests
     Assert.Empty(serials("2"))
   End Sub
 
-  ''' <summary>A critical fail gives the asset its critical failure category, and its audit trail the step with its notes.</summary>
+  ''' <summary>A result code the step links with a Critical failure type (Service Contract Details: the step's Add Failure
+  ''' Category) is a critical fail on that step alone; it gives the asset its critical failure category, and its audit trail the
+  ''' step with its notes.</summary>
   <Fact>
   Public Sub CriticalFailGivesTheAssetItsCriticalFailureCategory()
     Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
     Dim contract = _dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "AF crit " & tag, Nothing, False, Nothing, True)
-    Assert.True(_dal.ServiceItem.Save(contract.ReturnValue, Nothing, "Power", 2, False, False, False, Nothing, Nothing, True, Nothing).Success)
+    Dim stepItem = _dal.ServiceItem.Save(contract.ReturnValue, Nothing, "Power", 2, False, False, False, Nothing, Nothing, True, Nothing)
+    Dim otherItem = _dal.ServiceItem.Save(_dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "AF crit other " & tag, Nothing, False, Nothing, True).ReturnValue,
+                                          Nothing, "Power", 2, False, False, False, Nothing, Nothing, True, Nothing)
     Dim category = _dal.FailureCategory.Save(Nothing, Nothing, "Dead " & tag, "F" & tag, True, 2, False, False, False)
-    Scalar(_db, "UPDATE dbo.FailureCategory SET IsCritical = true WHERE FailureCategoryID = @p0", category.ReturnValue)
+    Assert.True(_dal.ServiceItemFailureCategory.Save(category.ReturnValue, FailureType.Critical, False, False, Nothing, stepItem.ReturnValue, Nothing, True, True).Success)
+    Dim isCritical = Function(item As Framework.ProcResult) _dal.FailureCategory_ByServiceItem.Get("F" & tag, item.ReturnValue, Nothing).Data.Rows(0).Field(Of Boolean)(Silos.FailureCategory_ByServiceItem.Fields.ISCRITICAL)
+    Assert.True(isCritical(stepItem)) ' the step editor's Process Result
+    Assert.False(isCritical(otherItem))
     Dim placed = CheckIn("AF-CRIT-" & tag, contract.ReturnValue)
     Dim stepID = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID).Data.Rows(0).Field(Of Integer)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMID)
     Assert.True(_dal.AssetServiceItem.Save(stepID, "dead", Nothing, Nothing, Nothing, Nothing, "F" & tag, Nothing, Nothing, Nothing).Success)

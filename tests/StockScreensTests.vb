@@ -38,11 +38,17 @@ Public Class StockScreensTests
     Dim order = CheckInOrder(_db, dal, client, locationId, "C" & cage, "CAGED-" & tag)
     RunSql(_db, "UPDATE dbo.SalesOrderLine SET StockLayerStockLocationName = '1' WHERE SalesOrderID = @p0", order)
     Assert.True(dal.SalesOrder_CalcTotals.Execute(order, Nothing, Nothing, Nothing, False, Nothing).Success)
-    CheckInOrder(_db, dal, client, locationId, Nothing, "LOOSE-" & tag)
+    Dim looseOrder = CheckInOrder(_db, dal, client, locationId, Nothing)
+    Assert.True(dal.SalesOrder_Delivery.Execute(looseOrder, 100, 77, 1).Success) ' its weighbridge ticket WB77
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=looseOrder, AssetSerialNo:="LOOSE-" & tag, ModuleSerialNo:="MOD-" & tag).Success)
 
     Dim uncaged = dal.Asset_MissingStockLocationID.Get(ConsignmentClientID:=client, LastProcessedDateFrom:=Date.Today.AddDays(-1), LastProcessedDateTo:=Date.Today)
     Assert.True(uncaged.Success, uncaged.ExtendedErrorMessage)
     Assert.Equal({"LOOSE-" & tag}, uncaged.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.Asset_MissingStockLocationID.Fields.ASSETSERIALNO)))
+    Assert.Equal("WB77", uncaged.Data.Rows(0).Field(Of String)(Silos.Asset_MissingStockLocationID.Fields.WEIGHBRIDGETICKETNAME)) ' Receipt Ref
+    Dim processing = dal.SalesOrderLine_ProcessingSearch.Get("LOOSE-" & tag).Data.Rows(0) ' Asset Processing's search
+    Assert.Equal(("WB77", "MOD-" & tag), (processing.Field(Of String)(Silos.SalesOrderLine_ProcessingSearch.Fields.WEIGHBRIDGETICKETNAME),
+                                          processing.Field(Of String)(Silos.SalesOrderLine_ProcessingSearch.Fields.MODULESERIALNO)))
     Dim summary = dal.StockLocation_Summary.Get(locationId)
     Assert.Equal(1, summary.Data.Rows.Cast(Of DataRow)().Single().Field(Of Integer)(Silos.StockLocation_Summary.Fields.ASSETCOUNT))
 

@@ -24,10 +24,11 @@ Public Class StocktakeTests
     _dal = APSV.DataLayer
   End Sub
 
-  ''' <summary>A new two-layer cage at location 1 holding a checked-in asset of that serial; gives the cage's name.</summary>
-  Private Function CagedAsset(serialNo As String) As String
+  ''' <summary>A new two-layer cage at location 1 (in the place or handling unit named) holding a checked-in asset of that
+  ''' serial; gives the cage's name.</summary>
+  Private Function CagedAsset(serialNo As String, Optional parentName As String = Nothing) As String
     Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-    Dim cage = _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1)
+    Dim cage = _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1, ParentStockLocationName:=parentName)
     Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.ReturnValue, AssetSerialNo:=serialNo, StockCageStockLocationName:="C" & cage.ReturnValue, StockLayerStockLocationName:="1")
     Assert.True(line.Success, line.ExtendedErrorMessage)
     Assert.True(_dal.SalesOrder_CalcTotals.Execute(order.ReturnValue, Nothing, Nothing, Nothing, False, Nothing).Success) ' as the check-in screen does
@@ -145,20 +146,22 @@ Public Class StocktakeTests
   End Sub
 
   ''' <summary>
-  ''' A With Resort stocktake: Add Stocktake Asset's search gives a cage's pending asset Expected and another asset Unexpected
-  ''' (so a re-sort cage can be given), the Conveyor Settings' drop-down offers the open place, Stocktake Details shows its
+  ''' A With Resort stocktake: Add Stocktake Asset's search gives a cage's pending asset Expected, with the handling unit its cage
+  ''' was made in, and another asset Unexpected (so a re-sort cage can be given), the Conveyor Settings' drop-down offers the open place, Stocktake Details shows its
   ''' handling unit and asset audit texts and the asset filter the asset statuses, and a completed place says who completed it.
   ''' </summary>
   <Fact>
   Public Sub WithResortStocktakeSearchStatusesCountsAndPlaces()
     Dim serial = "RES-" & Guid.NewGuid().ToString("N").Substring(0, 8)
-    Dim cage = CagedAsset(serial)
+    Dim unit = "H" & _dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, False, 1, Nothing).ReturnValue
+    Dim cage = CagedAsset(serial, unit)
     CagedAsset(serial & "-B")
     Dim stocktake = CInt(_dal.StockTake.Save(1, Nothing, 2, Nothing).ReturnValue)
     Dim place = CInt(_dal.StocktakeStockLocation_StockCage.Save(stocktake, Nothing, cage).ReturnValue)
-    For Each scan In {(serial, 1), (serial & "-B", 2)}
+    For Each scan In {(serial, 1, unit), (serial & "-B", 2, Nothing)}
       Dim found = _dal.Asset_StockTakeSearch.Get(place, scan.Item1).Data.Rows(0)
       Assert.Equal(scan.Item2, found.Field(Of Integer?)(Silos.Asset_StockTakeSearch.Fields.STOCKTAKEITEMSTATUSID))
+      Assert.Equal(scan.Item3, found.Field(Of String)(Silos.Asset_StockTakeSearch.Fields.PARENTSTOCKLOCATIONFULLNAME))
       Assert.Equal(place, found.Field(Of Integer?)(Silos.Asset_StockTakeSearch.Fields.STOCKTAKESTOCKLOCATIONID))
     Next
     Dim offered = Function() _dal.StocktakeStockLocation_SimpleList.Get(Nothing, Nothing, False, True, True).Data.AsEnumerable().Any(Function(r) r.Field(Of Integer)(Silos.StocktakeStockLocation_SimpleList.Fields.STOCKTAKESTOCKLOCATIONID) = place)

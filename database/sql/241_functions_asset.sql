@@ -221,8 +221,8 @@ BEGIN
         processingcompletecount = (SELECT count(*)::int FROM dbo.assetserviceitem s WHERE s.salesorderlineid = x.salesorderlineid
             AND s.processeddatetime IS NOT NULL),
         canbeprocessed = x.checkedindate IS NOT NULL,
-        criticalfailurecategoryid = (SELECT s.failurecategoryid FROM dbo.assetserviceitem s JOIN dbo.failurecategory f ON f.failurecategoryid = s.failurecategoryid
-            WHERE s.salesorderlineid = x.salesorderlineid AND f.iscritical ORDER BY s.processeddatetime DESC LIMIT 1)
+        criticalfailurecategoryid = (SELECT s.failurecategoryid FROM dbo.assetserviceitem s -- its last critical step's (usp_SaveAssetServiceItem)
+            WHERE s.salesorderlineid = x.salesorderlineid AND s.assetserviceitemstatusname = 'Critical Fail' ORDER BY s.processeddatetime DESC LIMIT 1)
     WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL;
     -- a destroyed, dispatched, transferred or approved asset keeps its status
     UPDATE dbo.asset a SET assetstatusid = CASE WHEN x.hasprocessingcomplete AND a.assetstatusid NOT IN (6, 7, 8, 17, 18) THEN 15 ELSE a.assetstatusid END,
@@ -234,8 +234,8 @@ BEGIN
     FROM dbo.salesorderline x LEFT JOIN LATERAL (SELECT s.processedbyuid, s.processeddatetime, u.userinitials FROM dbo.assetserviceitem s
         LEFT JOIN dbo.dbuser u ON u.dbuserid = s.processedbyuid WHERE s.salesorderlineid = x.salesorderlineid AND s.processeddatetime IS NOT NULL
         ORDER BY s.processeddatetime DESC LIMIT 1) p ON true
-    LEFT JOIN LATERAL (SELECT s.serviceitemnotes, s.serviceitemshortnotes FROM dbo.assetserviceitem s JOIN dbo.failurecategory f
-        ON f.failurecategoryid = s.failurecategoryid WHERE s.salesorderlineid = x.salesorderlineid AND f.iscritical
+    LEFT JOIN LATERAL (SELECT s.serviceitemnotes, s.serviceitemshortnotes FROM dbo.assetserviceitem s
+        WHERE s.salesorderlineid = x.salesorderlineid AND s.assetserviceitemstatusname = 'Critical Fail'
         ORDER BY s.processeddatetime DESC LIMIT 1) c ON true
     WHERE ($2 IS NULL OR x.salesorderlineid = $2) AND x.checkedindate IS NOT NULL AND a.assetid = x.assetid;
     UPDATE dbo.salesorderline x SET assetstatusid = a.assetstatusid -- the asset's line follows its status
@@ -255,7 +255,7 @@ BEGIN
         processedbyuid = dbo.fn_CurrentDBUserID(), failurecategoryid = f.failurecategoryid,
         assetserviceitemstatusname = CASE WHEN f.iscritical THEN 'Critical Fail' WHEN $3 IS NOT NULL THEN 'Pass After Repair'
             WHEN f.failurecategoryid IS NULL OR f.ispass THEN 'Pass' ELSE 'Non Critical Fail' END
-    FROM (SELECT 1) one LEFT JOIN LATERAL (SELECT c.* FROM dbo.usp_GetFailureCategory_ByServiceItem(nullif($7, ''),
+    FROM (SELECT 1) one LEFT JOIN LATERAL (SELECT c.failurecategoryid, b.iscritical, b.ispass FROM dbo.usp_GetFailureCategory_ByServiceItem(nullif($7, ''),
         (SELECT t.serviceitemid FROM dbo.assetserviceitem t WHERE t.assetserviceitemid = $1)) b
         JOIN dbo.failurecategory c ON upper(b.compositefailurecode) IN (upper(c.compositefailurecode), upper(c.failurecode)) LIMIT 1) f ON nullif($7, '') IS NOT NULL
     WHERE s.assetserviceitemid = $1;
@@ -287,9 +287,9 @@ RETURNS SETOF dbo.usp_getassetserviceitem_row LANGUAGE sql STABLE AS $$
         x.consignmentclientid, s.compositefailurecode,
         (SELECT min(n.assetserviceitemid) FROM dbo.assetserviceitem n WHERE n.salesorderlineid = s.salesorderlineid AND n.assetserviceitemid > s.assetserviceitemid),
         (SELECT max(n.assetserviceitemid) FROM dbo.assetserviceitem n WHERE n.salesorderlineid = s.salesorderlineid AND n.assetserviceitemid < s.assetserviceitemid),
-        coalesce(s.assetserialno, x.assetserialno), s.serviceitemfullname, nullif(s.compositefailurecode, '') IS NOT NULL,
+        coalesce(s.assetserialno, x.assetserialno), s.serviceitemfullname, coalesce(s.assetserviceitemstatusname = 'Critical Fail', false), -- its saved result's
         nullif(s.compositefailurecode, '') IS NOT NULL, x.salesorderid, s.processeddatetime IS NOT NULL,
-        coalesce(x.isdestructionapproved, false), coalesce(x.isdispatchapproved, false), false, nullif(s.compositefailurecode, '') IS NOT NULL,
+        coalesce(x.isdestructionapproved, false), coalesce(x.isdispatchapproved, false), false, coalesce(s.assetserviceitemstatusname = 'Critical Fail', false),
         (SELECT count(*)::int FROM dbo.assetserviceitem n WHERE n.salesorderlineid = s.salesorderlineid AND n.assetserviceitemid > s.assetserviceitemid
             AND n.processeddatetime IS NOT NULL),
         NULL::integer, false, true, x.simimeino, s.processeddatetime IS NOT NULL AND nullif(s.compositefailurecode, '') IS NULL,
@@ -375,9 +375,10 @@ RETURNS SETOF dbo.usp_getsalesorderline_processingsearch_row LANGUAGE sql STABLE
            (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = t.assetstatusid),
            (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid),
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid),
-           (SELECT x.manufacturername FROM dbo.manufacturer x WHERE x.manufacturerid = t.manufacturerid), t.moduleserialno,
+           (SELECT x.manufacturername FROM dbo.manufacturer x WHERE x.manufacturerid = t.manufacturerid),
+           (SELECT a.moduleserialno FROM dbo.asset a WHERE a.assetid = t.assetid), -- its asset's (check-in writes it there, 220)
            t.salesorderlineid, (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid),
-           t.trafficlightid, t.weighbridgeticketname
+           t.trafficlightid, (SELECT o.weighbridgeticketname FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid) -- its order's receipt ref
     FROM dbo.salesorderline t
     WHERE t.checkedindate IS NOT NULL AND ($1 IS NULL OR upper(t.assetserialno) = upper(btrim($1)))
       AND ($2 IS NULL OR t.salesorderlineid = $2)

@@ -576,7 +576,8 @@ RETURNS SETOF dbo."usp_getasset_stocktakesearch_row" LANGUAGE sql STABLE AS $$
            t."assetstatusid",
            (SELECT x."failurecategoryname" FROM dbo."failurecategory" x WHERE x."failurecategoryid" = t."criticalfailurecategoryid"),
            t."servicecontractid",
-           t."parentstocklocationfullname",
+           (SELECT dbo.stocklocation_fullname(s."parentstocklocationid") FROM dbo."stocklocation" s -- where its cage (or pallet) stands now, as 360
+            WHERE s."stocklocationid" = coalesce(t."stockcagestocklocationid", t."dispatchpalletstocklocationid")),
            (SELECT x."assettypename" FROM dbo."assettype" x WHERE x."assettypeid" = t."assettypeid"),
            EXISTS (SELECT 1 FROM dbo.stocktakeassetaudit d JOIN dbo.stocktakestocklocation k ON k.stocktakeid = d.stocktakeid
                    WHERE k.stocktakestocklocationid = $1 AND d.assetid = t.assetid), -- in its stocktake's asset audit (245)

@@ -75,7 +75,8 @@ RETURNS SETOF dbo."usp_getasset_missingstocklocationid_row" LANGUAGE sql STABLE 
                  coalesce(l.assetstatusid, a.assetstatusid) AS assetstatusid, coalesce(l.assettypeid, a.assettypeid) AS assettypeid,
                  l.consignmentclientid, coalesce(l.ownerclientid, a.ownerclientid) AS ownerclientid, l.salesorderlineid,
                  coalesce(l.servicecontractid, a.servicecontractid) AS servicecontractid, coalesce(l.trafficlightid, a.trafficlightid) AS trafficlightid,
-                 coalesce(l.manufacturerid, a.manufacturerid) AS manufacturerid, l.weighbridgeticketname, l.assetmatchtypeid,
+                 coalesce(l.manufacturerid, a.manufacturerid) AS manufacturerid, l.assetmatchtypeid,
+                 (SELECT o.weighbridgeticketname FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid) AS weighbridgeticketname, -- its order's receipt ref
                  coalesce(l.compositedeliverydate, l.checkedindate) AS deliverydate, l.badgeclientid, l.labelclientid,
                  a.lastprocessedbyuid, a.lastprocessedtext,
                  coalesce(a.lastprocesseddatetime, l.checkedindatetime, l.checkedindate::timestamp) AS processed,

@@ -83,11 +83,15 @@ RETURNS SETOF dbo."usp_getfailurecategory_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."failurecategoryid"
 $$;
 
--- Silos/FailureCategory_ByServiceItem: the failure category of that code among the service item's type.
+-- Silos/FailureCategory_ByServiceItem: the failure category of that code among the service item's type; it is critical
+-- where the step links it with a Critical failure type (Service Contract Details: the step's Add Failure Category, 427).
 CREATE TYPE dbo."usp_getfailurecategory_byserviceitem_row" AS ("compositefailurecode" text, "serviceitemid" integer, "salesorderlineid" integer, "iscritical" boolean, "ispass" boolean);
 CREATE FUNCTION dbo."usp_getfailurecategory_byserviceitem"("compositefailurecode" text DEFAULT NULL, "serviceitemid" integer DEFAULT NULL, "salesorderlineid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getfailurecategory_byserviceitem_row" LANGUAGE sql STABLE AS $$
-    SELECT coalesce(t."compositefailurecode", t."failurecode"), $2, $3, t."iscritical", t."ispass"
+    SELECT coalesce(t."compositefailurecode", t."failurecode"), $2, $3,
+           coalesce((SELECT bool_or(y."iscritical" OR y."failuretypename" = 'Critical') FROM dbo."serviceitemfailurecategory" k -- as usp_GetFailureType (427)
+                     JOIN dbo."failuretype" y ON y."failuretypeid" = k."failuretypeid" WHERE k."serviceitemid" = $2 AND k."failurecategoryid" = t."failurecategoryid"), false),
+           t."ispass"
     FROM dbo."failurecategory" t
     WHERE ($1 IS NULL OR upper(btrim($1)) IN (upper(t."compositefailurecode"), upper(t."failurecode")))
       AND ($2 IS NULL OR t."serviceitemtypeid" = (SELECT s."serviceitemtypeid" FROM dbo."serviceitem" s WHERE s."serviceitemid" = $2))
