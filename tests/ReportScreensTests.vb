@@ -23,7 +23,9 @@ Public Class ReportScreensTests
     Dim order = NewOrder(_db, "Report client " & Guid.NewGuid().ToString("N").Substring(0, 6))
     Dim contract = CInt(Scalar(_db, "INSERT INTO dbo.ServiceContract (ClientID, AssetTypeID, ServiceTypeID, ServiceContractName, IsActive, IsConfirmed) VALUES (@p0, 1, 3, 'Refurb', true, true) RETURNING ServiceContractID", order.ClientID))
     Scalar(_db, "INSERT INTO dbo.ServiceItem (ServiceContractID, ServiceItemName, ServiceItemTypeID, SortOrder, IsActive) VALUES (@p0, 'Visual Test', 1, 1, true), (@p0, 'Functional Test', 2, 2, true)", contract)
-    Scalar(_db, "INSERT INTO dbo.FailureCategory (FailureCategoryName, CompositeFailureCode, ServiceItemTypeID, IsCritical, IsActive) SELECT 'Cracked case', 'VT01', 1, true, true WHERE NOT EXISTS (SELECT 1 FROM dbo.FailureCategory WHERE CompositeFailureCode = 'VT01')")
+    Scalar(_db, "INSERT INTO dbo.FailureCategory (FailureCategoryName, CompositeFailureCode, ServiceItemTypeID, IsActive) SELECT 'Cracked case', 'VT01', 1, true WHERE NOT EXISTS (SELECT 1 FROM dbo.FailureCategory WHERE CompositeFailureCode = 'VT01')")
+    ' critical on the visual step: its failure category with the Critical failure type (Service Contract Details' Add Failure Category)
+    Scalar(_db, "INSERT INTO dbo.ServiceItemFailureCategory (ServiceItemID, FailureCategoryID, FailureTypeID, IsActive) SELECT i.ServiceItemID, f.FailureCategoryID, 1, true FROM dbo.ServiceItem i, dbo.FailureCategory f WHERE i.ServiceContractID = @p0 AND i.ServiceItemTypeID = 1 AND f.CompositeFailureCode = 'VT01'", contract)
     For Each serial In {"RPT-A", "RPT-B"}
       Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=serial, AssetTypeID:=1, ServiceContractID:=contract)
       Assert.True(line.Success, line.ErrorMessage)
