@@ -19,6 +19,32 @@ RETURNS boolean LANGUAGE sql IMMUTABLE AS $$
     SELECT l.checkedindate IS NOT NULL AND l.destroyeddate IS NULL AND l.dispatcheddate IS NULL AND NOT l.isdestroyed
 $$;
 
+-- A line's owner: its own, else its composite owner (check-in leaves the first empty; the line's totals write the second).
+CREATE FUNCTION dbo.SalesOrderLine_OwnerClientID(l dbo.salesorderline)
+RETURNS integer LANGUAGE sql IMMUTABLE AS $$
+    SELECT coalesce(l.ownerclientid, l.compositeownerclientid)
+$$;
+
+-- A line's receipt reference: its own, else its order's weighbridge ticket.
+CREATE FUNCTION dbo.SalesOrderLine_ReceiptRef(l dbo.salesorderline)
+RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT coalesce(l.weighbridgeticketname, (SELECT o.weighbridgeticketname FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid))
+$$;
+
+-- A line's cage is the one it names, else cage "C<id>".
+CREATE FUNCTION dbo.SalesOrderLine_StockCageName(l dbo.salesorderline)
+RETURNS text LANGUAGE sql IMMUTABLE AS $$
+    SELECT coalesce(l.stockcagestocklocationname, 'C' || l.stockcagestocklocationid)
+$$;
+
+-- The line's handling unit: its own, else its stock cage's parent when that is a handling unit (type 7).
+CREATE FUNCTION dbo.SalesOrderLine_HandlingUnitName(l dbo.salesorderline)
+RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT coalesce(l.handlingunitstocklocationname, (SELECT p.stocklocationname FROM dbo.stocklocation c
+                    JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid AND p.stocklocationtypeid = 7
+                    WHERE c.stocklocationid = l.stockcagestocklocationid))
+$$;
+
 CREATE FUNCTION dbo.usp_ProcessDestructionApprovalImport_Delete(ConsignmentClientID integer DEFAULT NULL)
 RETURNS void LANGUAGE sql AS $$
     DELETE FROM dbo.destructionapprovalimport i WHERE i."ConsignmentClientID" = $1;
@@ -97,7 +123,8 @@ BEGIN
 END $$;
 
 -- Destruction Approval: the lines in stock not yet approved for destruction or dispatch, by the screen's filters
--- (DestructionApprovedDate is the date the approval gives, not a filter).
+-- (DestructionApprovedDate is the date the approval gives, not a filter; the handling unit is the line's cage's), each
+-- with its badge and label clients and receipt reference.
 CREATE TYPE dbo."usp_getsalesorderline_destructionapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusid" integer, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "consignmentclientname" text, "isselected" boolean, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "weighbridgeticketname" text, "assetmodelname" text, "manufacturername" text, "manufacturerid" integer, "locationid" integer, "badgeclientname" text, "labelclientname" text, "filterassetmatchtypeid" integer, "assetmatchtypename" text, "isinstorage" boolean, "stockcagestocklocationname" text, "servicecontractfullname" text, "servicecontractid" integer, "checkedindate" date, "destructionapproveddate" date, "handlingunitstocklocationname" text, "originatorclientid" integer, "originatorclientname" text, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "compositeownerclientid" integer, "compositeownerclientname" text);
 CREATE FUNCTION dbo.SalesOrderLine_DestructionApprovable(AssetModelID integer, AssetSerialNo text, AssetStatusID integer,
         AssetTypeID integer, ConsignmentClientID integer, SalesOrderID integer, ManufacturerID integer, LocationID integer,
@@ -117,7 +144,7 @@ RETURNS SETOF dbo.salesorderline LANGUAGE sql STABLE AS $$
       AND ($9 IS NULL OR t.filterassetmatchtypeid = $9)
       AND ($10 IS NULL OR upper(t.stockcagestocklocationname) = upper($10))
       AND ($11 IS NULL OR t.servicecontractid = $11)
-      AND ($12 IS NULL OR upper(t.handlingunitstocklocationname) = upper($12))
+      AND ($12 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(t)) = upper(btrim($12)))
       AND ($13 IS NULL OR t.salesorderlineid = $13)
       AND ($14 IS NULL OR t.criticalfailurecategoryid = $14)
       AND ($15 IS NULL OR t.compositeownerclientid = $15)
@@ -134,11 +161,12 @@ RETURNS SETOF dbo."usp_getsalesorderline_destructionapprovallist_row" LANGUAGE s
            (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = t.assetstatusid),
            t.assettypeid, t.assettypename, t.consignmentclientid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid),
-           t.isselected, t.salesorderid, t.salesorderlineid, t.trafficlightid, t.weighbridgeticketname, t.assetmodelname,
-           t.manufacturername, t.manufacturerid, t.locationid, t.badgeclientname, t.labelclientname, t.filterassetmatchtypeid,
+           t.isselected, t.salesorderid, t.salesorderlineid, t.trafficlightid, dbo.SalesOrderLine_ReceiptRef(t), t.assetmodelname,
+           t.manufacturername, t.manufacturerid, t.locationid, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.badgeclientid),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.labelclientid), t.filterassetmatchtypeid,
            (SELECT x.assetmatchtypename FROM dbo.assetmatchtype x WHERE x.assetmatchtypeid = t.assetmatchtypeid),
            t.isinstorage, t.stockcagestocklocationname, t.servicecontractfullname, t.servicecontractid, t.checkedindate,
-           t.destructionapproveddate, t.handlingunitstocklocationname, t.originatorclientid,
+           t.destructionapproveddate, dbo.SalesOrderLine_HandlingUnitName(t), t.originatorclientid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.originatorclientid),
            t.criticalfailurecategoryid,
            (SELECT x.failurecategoryname FROM dbo.failurecategory x WHERE x.failurecategoryid = t.criticalfailurecategoryid),
@@ -181,24 +209,26 @@ BEGIN
     WHERE a.assetid = (SELECT l.assetid FROM dbo.salesorderline l WHERE l.salesorderlineid = $1);
 END $$;
 
--- Batch Asset Destruction: the approved lines still in stock, at the stock location given (cage, layer or location).
+-- Batch Asset Destruction: the approved lines still in stock, at the stock location given (cage, layer or location), each
+-- with its owner, badge and label clients, receipt reference, handling unit and cage.
 CREATE TYPE dbo."usp_getsalesorderline_destructionlist_row" AS ("assetid" integer, "assetserialno" text, "assettypename" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "ownerclientname" text, "assetstatusname" text, "assetmodelname" text, "manufacturername" text, "badgeclientname" text, "labelclientname" text, "weighbridgeticketname" text, "assetmatchtypename" text, "consignmentclientname" text, "destructionapproveddate" date, "servicecontractfullname" text, "destroyeddate" date, "handlingunitstocklocationname" text, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text, "isdestructionapproved" boolean, "stocklocationname" text);
 CREATE FUNCTION dbo.SalesOrderLine_AtLocation(l dbo.salesorderline, StockLocationName text)
-RETURNS boolean LANGUAGE sql IMMUTABLE AS $$
+RETURNS boolean LANGUAGE sql STABLE AS $$
     SELECT $2 IS NULL OR upper($2) IN (upper(l.stocklocationname), upper(l.stockcagestocklocationname),
-        upper(l.stocklayerstocklocationname), upper(l.handlingunitstocklocationname))
+        upper(l.stocklayerstocklocationname), upper(dbo.SalesOrderLine_HandlingUnitName(l)))
 $$;
 CREATE FUNCTION dbo.usp_GetSalesOrderLine_DestructionList(DestroyedDate date DEFAULT NULL, StockLocationName text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_destructionlist_row" LANGUAGE sql STABLE AS $$
     SELECT t.assetid, t.assetserialno, t.assettypename, t.salesorderid, t.salesorderlineid, t.trafficlightid,
-           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = dbo.SalesOrderLine_OwnerClientID(t)),
            (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = t.assetstatusid),
-           t.assetmodelname, t.manufacturername, t.badgeclientname, t.labelclientname, t.weighbridgeticketname,
+           t.assetmodelname, t.manufacturername, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.badgeclientid),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.labelclientid), dbo.SalesOrderLine_ReceiptRef(t),
            (SELECT x.assetmatchtypename FROM dbo.assetmatchtype x WHERE x.assetmatchtypeid = t.assetmatchtypeid),
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid),
-           t.destructionapproveddate, t.servicecontractfullname, t.destroyeddate, t.handlingunitstocklocationname,
+           t.destructionapproveddate, t.servicecontractfullname, t.destroyeddate, dbo.SalesOrderLine_HandlingUnitName(t),
            (SELECT x.failurecategoryname FROM dbo.failurecategory x WHERE x.failurecategoryid = t.criticalfailurecategoryid),
-           t.stocklayerstocklocationfullname, t.isdestructionapproved, t.stocklocationname
+           t.stocklayerstocklocationfullname, t.isdestructionapproved, dbo.SalesOrderLine_StockCageName(t)
     FROM dbo.salesorderline t
     WHERE t.isdestructionapproved AND dbo.SalesOrderLine_IsInStock(t) AND dbo.SalesOrderLine_AtLocation(t, $2)
     ORDER BY t.salesorderlineid

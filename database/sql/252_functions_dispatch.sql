@@ -227,13 +227,7 @@ BEGIN
     PERFORM dbo.usp_ProcessDispatchOrder_CalcTotals($1);
 END $$;
 
--- Stock Cages for Picking: the cages that hold assets of the order still to pick. A line's cage is the one it
--- names, else cage "C<id>".
-CREATE FUNCTION dbo.SalesOrderLine_StockCageName(l dbo.salesorderline)
-RETURNS text LANGUAGE sql IMMUTABLE AS $$
-    SELECT coalesce(l.stockcagestocklocationname, 'C' || l.stockcagestocklocationid)
-$$;
-
+-- Stock Cages for Picking: the cages that hold assets of the order still to pick (a line's cage: 251).
 CREATE FUNCTION dbo.StockCage_ID(StockCageStockLocationName text)
 RETURNS integer LANGUAGE sql STABLE AS $$
     SELECT coalesce((SELECT s.stocklocationid FROM dbo.stocklocation s WHERE s.stocklocationtypeid = 3
@@ -252,14 +246,6 @@ CREATE FUNCTION dbo.SalesOrderLine_PlaceName(l dbo.salesorderline)
 RETURNS text LANGUAGE sql STABLE AS $$
     SELECT coalesce(l.stocklocationstocklocationname, (SELECT p.stocklocationname FROM dbo.stocklocation c
                     JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid WHERE c.stocklocationid = l.stockcagestocklocationid))
-$$;
-
--- The line's handling unit: its own, else its stock cage's parent when that is a handling unit (type 7).
-CREATE FUNCTION dbo.SalesOrderLine_HandlingUnitName(l dbo.salesorderline)
-RETURNS text LANGUAGE sql STABLE AS $$
-    SELECT coalesce(l.handlingunitstocklocationname, (SELECT p.stocklocationname FROM dbo.stocklocation c
-                    JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid AND p.stocklocationtypeid = 7
-                    WHERE c.stocklocationid = l.stockcagestocklocationid))
 $$;
 
 CREATE TYPE dbo."usp_getdispatchorder_stockcagevalidate_row" AS ("isactive" boolean, "iswholestockcage" boolean, "dispatchorderid" integer, "hasdispatchorderstocklocation" boolean, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "locationid" integer, "locationname" text, "pickedmovementcount" integer, "totalassetcount" integer, "isempty" boolean);

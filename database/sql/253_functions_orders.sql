@@ -110,7 +110,7 @@ BEGIN
 END $$;
 
 -- Putting picked assets on a dispatch load (On Load, 3) or taking them off it (back to On Pallet, 2): the assets
--- of one dispatch pallet, or every picked asset of the filters' orders and pallets.
+-- of one dispatch pallet, or every picked asset of the filters' orders and pallets; their pallets go on the load too.
 CREATE FUNCTION dbo.SalesOrderLine_SetDispatchLoad(SalesOrderLineIDs integer[], DispatchLoadID integer)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
@@ -158,6 +158,9 @@ BEGIN
         RAISE EXCEPTION '*There are no picked assets to put on the dispatch load';
     END IF;
     PERFORM dbo.SalesOrderLine_SetDispatchLoad(v_ids, $1);
+    UPDATE dbo.stocklocation p SET dispatchloadid = $1
+    WHERE p.stocklocationtypeid = 8 AND upper(dbo.DispatchPallet_Name(p)) IN
+          (SELECT upper(l.dispatchpalletstocklocationname) FROM dbo.salesorderline l WHERE l.salesorderlineid = ANY (v_ids));
 END $$;
 
 -- The undo-dispatch-approval import: serial numbers of the dispatch order's assets still to pick, which the

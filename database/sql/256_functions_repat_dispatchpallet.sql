@@ -204,7 +204,8 @@ RETURNS void LANGUAGE sql AS $$
     SELECT dbo.SalesOrderTransferLine_AddLines($10, dbo.SalesOrderLine_InStockByFilters($1, $2, $3, $5, $6, $7, $8, $9, $11, NULL, $4, $12));
 $$;
 
--- Dispatch approval by the screen's filters onto the dispatch order, and its undo.
+-- Dispatch approval by the screen's filters onto the dispatch order (the owner as Dispatch Approval's list takes it, 341),
+-- and its undo.
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_ApproveAllForDispatch(AssetModelID integer DEFAULT NULL, AssetSerialNo text DEFAULT NULL,
         AssetTypeID integer DEFAULT NULL, ConsignmentClientID integer DEFAULT NULL, DispatchOrderID integer DEFAULT NULL,
         FailureCategoryID integer DEFAULT NULL, FilterAssetMatchTypeID integer DEFAULT NULL, FilterAssetStatusID integer DEFAULT NULL,
@@ -220,9 +221,10 @@ BEGIN
     IF $5 IS NULL THEN
         RAISE EXCEPTION '*A dispatch order is required';
     END IF;
-    v_ids := array(SELECT x FROM unnest(dbo.SalesOrderLine_InStockByFilters($1, $2, $3, $14, $22, $8, $11, $12, NULL, $13, $4, NULL)) x
+    v_ids := array(SELECT x FROM unnest(dbo.SalesOrderLine_InStockByFilters($1, $2, $3, $14, $22, $8, $11, $12, NULL, NULL, $4, NULL)) x
                    JOIN dbo.salesorderline l ON l.salesorderlineid = x
                    WHERE l.dispatchorderid IS NULL AND NOT l.isdestructionapproved
+                     AND ($13 IS NULL OR dbo.SalesOrderLine_OwnerClientID(l) = $13)
                      AND ($6 IS NULL OR l.failurecategoryid = $6) AND ($7 IS NULL OR l.filterassetmatchtypeid = $7)
                      AND (NOT coalesce($9, false) OR l.isinstorage) AND (NOT coalesce($10, false) OR NOT l.isinstorage)
                      AND ($15 IS NULL OR l.repatassetdecisionid = $15)

@@ -159,8 +159,9 @@ RETURNS SETOF dbo."usp_getsalesorderline_byassetid_row" LANGUAGE sql STABLE AS $
 $$;
 
 -- Silos/SalesOrderLine_DispatchApprovalList: the lines Approve All for Dispatch takes (in stock, on no dispatch order, not
--- approved for destruction), by the screen's filters; each with its badge and label clients, its handling unit and stock
--- item (cage, its Stock Item Ref), its order's receipt reference and whether its status is a critical fail.
+-- approved for destruction), by the screen's filters; each with its owner (the line's, else its composite owner, 251: the
+-- data layer filters a reused result on it too), badge and label clients, its handling unit and stock item (cage, its
+-- Stock Item Ref), its order's receipt reference and whether its status is a critical fail.
 CREATE TYPE dbo."usp_getsalesorderline_dispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "consignmentclientid" integer, "isselected" boolean, "ownerclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "weighbridgeticketname" text, "assetmodelname" text, "manufacturername" text, "manufacturerid" integer, "locationid" integer, "isallcriticalfail" boolean, "badgeclientname" text, "labelclientname" text, "filterassetmatchtypeid" integer, "assetmatchtypename" text, "isinstorage" boolean, "isnotinstorage" boolean, "failurecategoryid" integer, "failurecategoryname" text, "filterassetstatusid" integer, "locationname" text, "dispatchorderid" integer, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "isrepatriation" boolean, "consignmentclientname" text, "stocklocationfullname" text, "stocklocationname" text, "returnreasonid" integer, "returnreasonname" text, "modelgroupid" integer, "modelgroupname" text, "workflowtypeid" integer, "workflowtypename" text, "servicecontractid" integer, "servicecontractname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_dispatchapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "locationid" integer DEFAULT NULL, "filterassetmatchtypeid" integer DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "failurecategoryid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "isrepatriation" boolean DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "returnreasonid" integer DEFAULT NULL, "modelgroupid" integer DEFAULT NULL, "workflowtypeid" integer DEFAULT NULL, "servicecontractid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql STABLE AS $$
@@ -172,11 +173,11 @@ RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql 
            t."assettypename",
            t."consignmentclientid",
            false,
-           t."ownerclientid",
+           dbo.SalesOrderLine_OwnerClientID(t),
            t."salesorderid",
            t."salesorderlineid",
            t."trafficlightid",
-           coalesce(t."weighbridgeticketname", (SELECT o."weighbridgeticketname" FROM dbo."salesorder" o WHERE o."salesorderid" = t."salesorderid")),
+           dbo.SalesOrderLine_ReceiptRef(t),
            t."assetmodelname",
            t."manufacturername",
            t."manufacturerid",
@@ -209,7 +210,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_dispatchapprovallist_row" LANGUAGE sql 
            t."servicecontractid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid")
     FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."assetserialno" = $2) AND ($3 IS NULL OR t."assettypeid" = $3) AND ($4 IS NULL OR t."consignmentclientid" = $4) AND ($5 IS NULL OR t."ownerclientid" = $5) AND ($6 IS NULL OR t."salesorderid" = $6) AND ($7 IS NULL OR t."manufacturerid" = $7) AND ($8 IS NULL OR t."locationid" = $8) AND ($12 IS NULL OR t."failurecategoryid" = $12) AND t."dispatchorderid" IS NULL AND NOT t."isdestructionapproved" AND dbo.SalesOrderLine_IsInStock(t) AND ($9 IS NULL OR t."filterassetmatchtypeid" = $9) AND ($13 IS NULL OR t."assetstatusid" = $13) AND (NOT coalesce($10, false) OR t."isinstorage") AND (NOT coalesce($11, false) OR NOT t."isinstorage") AND (NOT coalesce($17, false) OR t."isrepatriation") AND ($15 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(t)) = upper(btrim($15))) AND ($16 IS NULL OR t."repatassetdecisionid" = $16) AND ($18 IS NULL OR upper(dbo.SalesOrderLine_StockCageName(t)) = upper(btrim($18))) AND ($19 IS NULL OR t."returnreasonid" = $19) AND ($20 IS NULL OR t."modelgroupid" = $20) AND ($21 IS NULL OR t."workflowtypeid" = $21) AND ($22 IS NULL OR t."servicecontractid" = $22)
+    WHERE ($1 IS NULL OR t."assetmodelid" = $1) AND ($2 IS NULL OR t."assetserialno" = $2) AND ($3 IS NULL OR t."assettypeid" = $3) AND ($4 IS NULL OR t."consignmentclientid" = $4) AND ($5 IS NULL OR dbo.SalesOrderLine_OwnerClientID(t) = $5) AND ($6 IS NULL OR t."salesorderid" = $6) AND ($7 IS NULL OR t."manufacturerid" = $7) AND ($8 IS NULL OR t."locationid" = $8) AND ($12 IS NULL OR t."failurecategoryid" = $12) AND t."dispatchorderid" IS NULL AND NOT t."isdestructionapproved" AND dbo.SalesOrderLine_IsInStock(t) AND ($9 IS NULL OR t."filterassetmatchtypeid" = $9) AND ($13 IS NULL OR t."assetstatusid" = $13) AND (NOT coalesce($10, false) OR t."isinstorage") AND (NOT coalesce($11, false) OR NOT t."isinstorage") AND (NOT coalesce($17, false) OR t."isrepatriation") AND ($15 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(t)) = upper(btrim($15))) AND ($16 IS NULL OR t."repatassetdecisionid" = $16) AND ($18 IS NULL OR upper(dbo.SalesOrderLine_StockCageName(t)) = upper(btrim($18))) AND ($19 IS NULL OR t."returnreasonid" = $19) AND ($20 IS NULL OR t."modelgroupid" = $20) AND ($21 IS NULL OR t."workflowtypeid" = $21) AND ($22 IS NULL OR t."servicecontractid" = $22)
     ORDER BY t."salesorderlineid"
 $$;
 

@@ -385,10 +385,9 @@ RETURNS SETOF dbo."usp_getsalesorderline_operativedestructionlist_row" LANGUAGE 
     SELECT t.assetid, t.assetmodelname, t.assetserialno, (SELECT x.assetstatusname FROM dbo.assetstatus x WHERE x.assetstatusid = t.assetstatusid),
            t.assettypename, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.badgeclientid), t.consignmentclientid, t.destroyedtext,
            t.isdestroyed, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.labelclientid), t.manufacturername,
-           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = coalesce(t.ownerclientid, t.compositeownerclientid)), t.salesorderid, t.salesorderlineid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = dbo.SalesOrderLine_OwnerClientID(t)), t.salesorderid, t.salesorderlineid,
            (SELECT x.servicecontractname FROM dbo.servicecontract x WHERE x.servicecontractid = t.servicecontractid), t.trafficlightid,
-           coalesce(t.weighbridgeticketname, (SELECT o.weighbridgeticketname FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid)),
-           t.stockcagestocklocationname, t.stocklayerstocklocationfullname
+           dbo.SalesOrderLine_ReceiptRef(t), t.stockcagestocklocationname, t.stocklayerstocklocationfullname
     FROM dbo.salesorderline t
     WHERE ($1 IS NULL OR upper(t.stockcagestocklocationname) = upper($1))
     ORDER BY t.salesorderlineid
