@@ -97,6 +97,7 @@ Public Class DispatchTests
   ''' Dispatch Approval lists the client's assets in stock on no dispatch order and not approved for destruction, with their
   ''' badge and label clients and stock item (its cage, by which the undo list is filtered too);
   ''' approved, an asset leaves that list for the Undo Dispatch Approval list, whose ticked row (Undo) takes it off again.
+  ''' The Owner filter and Approve All for Dispatch take the line's composite owner (check-in leaves its own owner empty).
   ''' </summary>
   <Fact>
   Public Sub DispatchApprovalListsFreeAssetsAndTheUndoListUndoesThem()
@@ -106,10 +107,15 @@ Public Class DispatchTests
     Dim cage = NewCage(_db)
     Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=free, BadgeClientID:=order.ClientID, LabelClientID:=order.ClientID, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
     CheckIn(dal, order.SalesOrderID, cage, doomed)
+    Assert.True(dal.SalesOrder_CalcTotals.Execute(order.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
     Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(AssetSerialNo:=doomed, SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
     Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
-    Dim listed = Function() dal.SalesOrderLine_DispatchApprovalList.Get(ConsignmentClientID:=order.ClientID, DispatchOrderID:=dispatchOrderId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")).ToList()
-    Assert.Equal({free}, listed())
+    Dim listed = Function(owner As Integer?) dal.SalesOrderLine_DispatchApprovalList.Get(ConsignmentClientID:=order.ClientID, OwnerClientID:=owner, DispatchOrderID:=dispatchOrderId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")).ToList()
+    Assert.Equal({free}, listed(Nothing))
+    ' by its owner: from the database, and from the list already read (the data layer filters it on its owner column)
+    Assert.Equal({free}, listed(order.ClientID))
+    dal.ExpireAllCache()
+    Assert.Equal({free}, listed(order.ClientID))
     Dim approvable = dal.SalesOrderLine_DispatchApprovalList.Get(ConsignmentClientID:=order.ClientID).Data.Rows(0)
     Dim clientName = CStr(Scalar(_db, "SELECT ClientName FROM dbo.Client WHERE ClientID = @p0", order.ClientID))
     Assert.Equal({clientName, clientName, cage}, {approvable.Field(Of String)("BadgeClientName"), approvable.Field(Of String)("LabelClientName"), approvable.Field(Of String)("StockLocationName")})
@@ -117,12 +123,15 @@ Public Class DispatchTests
     Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", free))
     Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
     dal.ExpireAllCache()
-    Assert.Empty(listed())
+    Assert.Empty(listed(Nothing))
     Dim row = dal.SalesOrderLine_UndoDispatchApprovalList.Get(DispatchOrderID:=dispatchOrderId, StockLocationName:=cage).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal(cage, row.Field(Of String)("StockLocationName"))
     Dim undone = dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, row.Field(Of Boolean?)("Undo").GetValueOrDefault())
     Assert.True(undone.Success, undone.ErrorMessage)
     Assert.Equal(0L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)))
+    Dim all = dal.SalesOrderLine_ApproveAllForDispatch.Execute(ConsignmentClientID:=order.ClientID, DispatchOrderID:=dispatchOrderId, OwnerClientID:=order.ClientID)
+    Assert.True(all.Success, all.ErrorMessage)
+    Assert.Equal(dispatchOrderId, CInt(Scalar(_db, "SELECT DispatchOrderID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId)))
   End Sub
 
   ''' <summary>
@@ -228,25 +237,32 @@ Public Class DispatchTests
   ''' <summary>
   ''' A certificate of destruction names the set-up's document control text, the client's WEEE contact and the permit in
   ''' force on its destroyed date (a WEEE permit makes a WEEE certificate); Asset Destruction lists each asset of the cage
-  ''' with its label client, its order's receipt reference and its owner.
+  ''' with its label client, its order's receipt reference and its owner, Destruction Approval (by the cage's handling unit)
+  ''' with its label client, receipt reference and handling unit, and Batch Asset Destruction (of the handling unit) with all
+  ''' of them and its cage.
   ''' </summary>
   <Fact>
   Public Sub CertificateNamesItsPermitAndWeeeContact()
     Dim dal = OpenDataLayer(_db)
     Dim name = "Certificate permit " & Guid.NewGuid().ToString("N").Substring(0, 6)
     Dim order = NewOrder(_db, name)
-    Dim cage = NewCage(_db)
+    Dim unit = "H" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_BatchAddHandlingUnit(handlingunitcount => 1)"))
+    Dim cage = "C" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_AddStockCage(layercount => 1, parentstocklocationname => @p0)", unit))
     CheckIn(dal, order.SalesOrderID, cage, "CPW-" & order.SalesOrderID)
     Assert.True(dal.SalesOrder_CalcTotals.Execute(order.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
     Scalar(_db, "UPDATE dbo.SalesOrder SET WeighbridgeTicketName = 'WB-' || SalesOrderID WHERE SalesOrderID = @p0; UPDATE dbo.SalesOrderLine SET LabelClientID = @p1 WHERE SalesOrderID = @p0", order.SalesOrderID, order.ClientID)
     Dim listed = dal.SalesOrderLine_OperativeDestructionList.Get(cage).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal((name, "WB-" & order.SalesOrderID, name), (listed.Field(Of String)("LabelClientName"), listed.Field(Of String)("WeighbridgeTicketName"), listed.Field(Of String)("OwnerClientName")))
+    Dim approvable = dal.SalesOrderLine_DestructionApprovalList.Get(SalesOrderID:=order.SalesOrderID, HandlingUnitStockLocationName:=unit).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal((name, "WB-" & order.SalesOrderID, unit), (approvable.Field(Of String)("LabelClientName"), approvable.Field(Of String)("WeighbridgeTicketName"), approvable.Field(Of String)("HandlingUnitStockLocationName")))
 
     Assert.True(dal.Contact.Save(Nothing, order.ClientID, Nothing, Nothing, Nothing, Nothing, "Ada", True, False, "Lane", Nothing, Nothing, Nothing, "Compliance Lead", Nothing, True, False, False, False, False, False, False).Success)
     Scalar(_db, "INSERT INTO dbo.DestructionPermit (PermitNo, FromDate, ToDate, IsWEEE) VALUES ('EPR-OLD', current_date - 400, current_date - 1, false), ('EPR-' || @p0, current_date - 1, current_date + 1, true)", order.SalesOrderID)
     Dim control = CStr(Scalar(_db, "UPDATE dbo.Config SET DestructionCertificateDocumentControlText = coalesce(DestructionCertificateDocumentControlText, 'DOC-CTL-1') RETURNING DestructionCertificateDocumentControlText"))
     Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
-    Assert.True(dal.SalesOrderLine_DestroyAll.Execute(Date.Today, cage, False).Success)
+    Dim batch = dal.SalesOrderLine_DestructionList.Get(Date.Today, unit).Data.Rows.Cast(Of DataRow)().Single()
+    Assert.Equal({name, name, "WB-" & order.SalesOrderID, unit, cage}, {"OwnerClientName", "LabelClientName", "WeighbridgeTicketName", "HandlingUnitStockLocationName", "StockLocationName"}.Select(Function(c) batch.Field(Of String)(c)))
+    Assert.True(dal.SalesOrderLine_DestroyAll.Execute(Date.Today, unit, False).Success)
     Dim id = CInt(Scalar(_db, "SELECT DestructionCertificateID FROM dbo.DestructionCertificate WHERE ConsignmentClientID = @p0", order.ClientID))
     Dim certificate = dal.DestructionCertificate.Get(id).Data.Rows(0)
     Assert.Equal(("EPR-" & order.SalesOrderID, True, "Ada Lane", "Compliance Lead", control),
@@ -260,7 +276,8 @@ Public Class DispatchTests
   ''' (a pallet or layer that does not exist is refused), which, closed, is offered to a dispatch load; put on the load
   ''' and dispatched, the asset is Dispatched, the load shows it and the pallet is Dispatched, while the order's asset on
   ''' another pallet stays picked (the order is not completed). An open pallet is not offered to a load. Dispatch Loads
-  ''' lists the load by its status with its pallets and dispatch-to client and address.
+  ''' lists the load by its status with its pallets and dispatch-to client and address. Assign All puts the other closed
+  ''' pallet, not only its assets, on a second load (Dispatch Loads counts it).
   ''' </summary>
   <Fact>
   Public Sub PickedPalletIsLoadedOnceClosedAndDispatched()
@@ -341,6 +358,12 @@ Public Class DispatchTests
     Assert.Empty(dal.SalesOrderLine_ByDispatchOrderID.Get(DispatchOrderID:=dispatchOrderId, DispatchApprovedStatusID:=1).Data.Rows)
     Dim dispatched = dal.SalesOrderLine_ByDispatchOrderID.Get(DispatchOrderID:=dispatchOrderId, DispatchApprovedStatusID:=4).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal(Scalar(_db, "SELECT UserInitials FROM dbo.DBUser WHERE DBUserID = (SELECT DispatchApprovedByUID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0)", lineId), dispatched.Field(Of String)("DispatchApprovedUserInitials"))
+
+    Assert.True(dal.StockLocation_CloseDispatchPallet.Execute(False, otherPallet).Success)
+    Dim secondLoadId = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDF", Nothing, False).ReturnValue)
+    Assert.True(dal.StockLocation_AssignAllDispatchPalletDispatchLoadID.Execute(secondLoadId, dispatchOrderId).Success)
+    dal.ExpireAllCache()
+    Assert.Equal(1, dal.DispatchLoad_List.Get(FilterDispatchLoadStatusID:=-1).Data.AsEnumerable().Single(Function(r) r.Field(Of Integer)("DispatchLoadID") = secondLoadId).Field(Of Integer)("DispatchPalletCount"))
   End Sub
 
   ''' <summary>
