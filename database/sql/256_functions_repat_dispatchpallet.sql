@@ -183,7 +183,7 @@ RETURNS integer[] LANGUAGE sql STABLE AS $$
                    AND ($4 IS NULL OR l.salesorderid = $4) AND ($5 IS NULL OR l.servicecontractid = $5)
                    AND ($6 IS NULL OR l.assetstatusid = $6) AND ($7 IS NULL OR l.locationid = $7)
                    AND ($8 IS NULL OR l.manufacturerid = $8) AND ($9 IS NULL OR upper(l.stockcagestocklocationname) = upper($9))
-                   AND ($10 IS NULL OR l.ownerclientid = $10) AND ($11 IS NULL OR l.consignmentclientid = $11)
+                   AND ($10 IS NULL OR dbo.SalesOrderLine_OwnerClientID(l) = $10) AND ($11 IS NULL OR l.consignmentclientid = $11)
                    AND ($12 IS NULL OR l.criticalfailurecategoryid = $12))
 $$;
 
@@ -205,8 +205,7 @@ RETURNS void LANGUAGE sql AS $$
     SELECT dbo.SalesOrderTransferLine_AddLines($10, dbo.SalesOrderLine_InStockByFilters($1, $2, $3, $5, $6, $7, $8, $9, $11, NULL, $4, $12));
 $$;
 
--- Dispatch approval by the screen's filters onto the dispatch order (the owner as Dispatch Approval's list takes it, 341),
--- and its undo.
+-- Dispatch approval by the screen's filters onto the dispatch order, and its undo.
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_ApproveAllForDispatch(AssetModelID integer DEFAULT NULL, AssetSerialNo text DEFAULT NULL,
         AssetTypeID integer DEFAULT NULL, ConsignmentClientID integer DEFAULT NULL, DispatchOrderID integer DEFAULT NULL,
         FailureCategoryID integer DEFAULT NULL, FilterAssetMatchTypeID integer DEFAULT NULL, FilterAssetStatusID integer DEFAULT NULL,
@@ -222,10 +221,9 @@ BEGIN
     IF $5 IS NULL THEN
         RAISE EXCEPTION '*A dispatch order is required';
     END IF;
-    v_ids := array(SELECT x FROM unnest(dbo.SalesOrderLine_InStockByFilters($1, $2, $3, $14, $22, $8, $11, $12, NULL, NULL, $4, NULL)) x
+    v_ids := array(SELECT x FROM unnest(dbo.SalesOrderLine_InStockByFilters($1, $2, $3, $14, $22, $8, $11, $12, NULL, $13, $4, NULL)) x
                    JOIN dbo.salesorderline l ON l.salesorderlineid = x
                    WHERE l.dispatchorderid IS NULL AND NOT l.isdestructionapproved
-                     AND ($13 IS NULL OR dbo.SalesOrderLine_OwnerClientID(l) = $13)
                      AND ($6 IS NULL OR l.failurecategoryid = $6) AND ($7 IS NULL OR l.filterassetmatchtypeid = $7)
                      AND (NOT coalesce($9, false) OR l.isinstorage) AND (NOT coalesce($10, false) OR NOT l.isinstorage)
                      AND ($15 IS NULL OR l.repatassetdecisionid = $15)
