@@ -110,6 +110,53 @@ Public Class WinFormsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' User Roles sorted by two header clicks (descending), then a name typed into the new row letter by letter: the
+    ''' name stays whole, the row takes its sorted place once another is entered, and the list filled again (Save) is sorted the same way.
+    ''' </summary>
+    <Fact>
+    Public Sub SortedGridTakesANewRowWholeAndStaysSortedWhenFilledAgain()
+        Dim grid As New RalnoRo.WinForms.Controls.Grids.Grid("Grid", GetType(InputColumns), Nothing, PermissionType.Editable) With {.IsInsertable = True}
+        Dim names = Function(values As String()) As DataTable
+                        Dim table As New DataTable
+                        table.Columns.Add("Name", GetType(String))
+                        For Each value In values
+                            table.Rows.Add(value)
+                        Next
+                        Return table
+                    End Function
+        Using form As New System.Windows.Forms.Form
+            form.Controls.Add(grid)
+            form.Show()
+            grid.RefreshGrid(names({"Admin", "Sales", "Operative", "System"}))
+            grid.ControlPermissions.RuntimePermissionType = PermissionType.Enabled
+            Dim view = CType(grid.Controls(0), Telerik.WinControls.UI.RadGridView).GridControl
+            Dim shown = Function() view.Rows.Cast(Of System.Windows.Forms.DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) Convert.ToString(r.Cells(0).Value)).ToArray()
+            For i = 1 To 2
+                GetType(System.Windows.Forms.DataGridView).GetMethod("OnColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellMouseEventArgs(0, -1, 0, 0, New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
+            Next
+            Assert.Equal({"System", "Sales", "Operative", "Admin"}, shown())
+            view.Focus()
+            Dim typeNewRow = Sub(name As String)
+                                 view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(0)
+                                 view.BeginEdit(True)
+                                 For Each c In name
+                                     view.EditingControl.Text &= c
+                                 Next
+                             End Sub
+            typeNewRow("Warehouse Lead")
+            ' Typed at the end, the list in its own order; entering another row sorts again with the cursor on it.
+            Assert.Equal({"Admin", "Sales", "Operative", "System", "Warehouse Lead"}, shown())
+            view.CurrentCell = view.Rows(1).Cells(0)
+            Assert.Equal({"Warehouse Lead", "System", "Sales", "Operative", "Admin"}, shown())
+            Assert.Equal("Sales", CStr(view.CurrentCell.Value))
+            ' Saved from the new row, the list filled again is sorted as its header shows.
+            typeNewRow("Night Shift")
+            grid.RefreshGrid(names({"Admin", "Night Shift", "Sales", "Warehouse Lead"}))
+            Assert.Equal({"Warehouse Lead", "Sales", "Night Shift", "Admin"}, shown())
+        End Using
+    End Sub
+
     Private Class PlaceColumns
         Public Shared ReadOnly Property StockLocationID As New RalnoRo.WinForms.Controls.Grids.GridColumn("StockLocationID", RalnoRo.WinForms.Controls.Grids.ColumnType.ComboBox, "Stock Location")
     End Class

@@ -322,6 +322,9 @@ Namespace Telerik.WinControls.UI
                 Try
                     BindColumnNames(TryCast(value, DataTable))
                     GridControl.DataSource = value
+                    ' A list filled again is sorted as its header shows (the new table's view has no sort).
+                    Dim sorted = GridControl.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.HeaderCell.SortGlyphDirection <> SortOrder.None AndAlso c.SortMode <> DataGridViewColumnSortMode.NotSortable)
+                    If value IsNot Nothing AndAlso sorted IsNot Nothing Then GridControl.Sort(sorted, If(sorted.HeaderCell.SortGlyphDirection = SortOrder.Ascending, ListSortDirection.Ascending, ListSortDirection.Descending))
                 Finally
                     GridControl.EditMode = DataGridViewEditMode.EditOnEnter
                 End Try
@@ -379,7 +382,8 @@ Namespace Telerik.WinControls.UI
     ''' The grid's DataGridView. Bound to a table, entering the blank row at the end adds a row to the
     ''' table at once and moves there (the pending new-row item of the Windows Forms data binding
     ''' loses its place under Mono when it is committed); a row added so and left without an edit
-    ''' is dropped when the next one is started.
+    ''' is dropped when the next one is started. In a sorted list the new row is typed at the end, the
+    ''' sort held back until another row is entered (a row moving under the open editor took its typing).
     ''' </summary>
     Friend Class NewRowDataGridView
         Inherits DataGridView
@@ -387,6 +391,7 @@ Namespace Telerik.WinControls.UI
         Private _isAdding As Boolean
         Private _addedRow As DataRow
         Private _isAddedRowEdited As Boolean
+        Private _heldSort As (View As DataView, Sort As String)
 
         Private Shared ReadOnly FirstColumnField As Reflection.FieldInfo = GetType(DataGridView).GetField("first_col_index", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
 
@@ -415,6 +420,7 @@ Namespace Telerik.WinControls.UI
 
         Protected Overrides Sub OnDataSourceChanged(e As EventArgs)
             _addedRow = Nothing
+            _heldSort = Nothing
             MyBase.OnDataSourceChanged(e)
         End Sub
 
@@ -430,6 +436,11 @@ Namespace Telerik.WinControls.UI
             Try
                 Dim columnIndex = If(CurrentCell Is Nothing, Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).First().Index, CurrentCell.ColumnIndex)
                 If IsAddedRow(_addedRow) AndAlso Not _isAddedRowEdited Then _addedRow.Delete()
+                If view.Sort <> "" Then
+                    _heldSort = (view, view.Sort)
+                    EndEdit()
+                    view.Sort = ""
+                End If
                 Dim row = view.Table.NewRow()
                 view.Table.Rows.Add(row)
                 _addedRow = row
@@ -443,6 +454,21 @@ Namespace Telerik.WinControls.UI
             Finally
                 _isAdding = False
             End Try
+        End Sub
+
+        ''' <summary>Another row entered, the held sort is applied again; the cursor stays on the row entered.</summary>
+        Protected Overrides Sub OnCurrentCellChanged(e As EventArgs)
+            MyBase.OnCurrentCellChanged(e)
+            Dim entered = TryCast(CurrentRow?.DataBoundItem, DataRowView)
+            If _isAdding OrElse entered Is Nothing OrElse entered.DataView IsNot _heldSort.View OrElse entered.Row Is _addedRow Then Exit Sub
+            Dim columnIndex = CurrentCell.ColumnIndex
+            Dim sort = _heldSort.Sort
+            _heldSort = Nothing
+            EndEdit()
+            entered.DataView.Sort = sort
+            For i = 0 To entered.DataView.Count - 1
+                If entered.DataView(i).Row Is entered.Row Then CurrentCell = Rows(i).Cells(columnIndex)
+            Next
         End Sub
 
         Private _editedCell As Point = New Point(-1, -1)
