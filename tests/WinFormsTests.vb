@@ -379,6 +379,37 @@ Public Class WinFormsScreenTests
         Assert.Equal(allTabs, shown())
     End Sub
 
+    ''' <summary>
+    ''' Error Log opened with Auto-Collapse Filter Panel, then the late resize event of a newly started program (Mono's X11
+    ''' driver gives windows their old size back) reaches the collapsed filter panel: it keeps no width, so it is not drawn
+    ''' over the list.
+    ''' </summary>
+    <Fact>
+    Public Sub CollapsedFilterPanelGivenItsOldSizeBackIsNotDrawnOverTheList()
+        ' Built afresh, as in a newly started program (an earlier test may have left it open).
+        OpenScreen(Of GALROREN.Main.Screens.ErrorLog.List.Fields)(_form, Sub() ClickMenuItem("ErrorLog_List"))
+        _form.Invoke(Sub() _form.ExpireNextView())
+        RalnoRo.WinForms.Settings.WFSV.IsAutoCollapseFilterPanel = True
+        Try
+            OpenScreen(Of GALROREN.Main.Screens.ErrorLog.List.Fields)(_form, Sub() ClickMenuItem("ErrorLog_List"))
+        Finally
+            RalnoRo.WinForms.Settings.WFSV.IsAutoCollapseFilterPanel = False
+        End Try
+        Dim area = OnUI(_form, Function() CType(_form.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL), System.Windows.Forms.Control))
+        Dim panel = OnUI(_form, Function() Descendants(area).OfType(Of Telerik.WinControls.UI.RadScrollablePanel)().First(Function(p) p.AutoScroll))
+        ' The X server's late report of the old sizes: Mono's window records take them and the controls read them back.
+        Dim hwndType = GetType(System.Windows.Forms.Control).Assembly.GetType("System.Windows.Forms.Hwnd")
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static
+        OnUI(_form, Function()
+                        For Each control In {area, panel.Parent, panel}
+                            hwndType.GetField("width", flags).SetValue(hwndType.GetMethod("ObjectFromHandle", flags).Invoke(Nothing, {control.Handle}), If(control Is area, RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL_WIDTH, 210))
+                            GetType(System.Windows.Forms.Control).GetMethod("UpdateBounds", flags, Nothing, Type.EmptyTypes, Nothing).Invoke(control, Nothing)
+                        Next
+                        Return True
+                    End Function)
+        WaitUntil(Function() OnUI(_form, Function() area.Width) = 0, "the collapsed filter panel to keep no width")
+    End Sub
+
     ''' <summary>Client Report Text with typing not yet saved: a click on another tab is refused and the typing stays;
     ''' after Cancel the tab opens.</summary>
     <Fact>

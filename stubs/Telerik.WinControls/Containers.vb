@@ -276,7 +276,9 @@ Namespace Telerik.WinControls.UI
         ''' from before can give the control its old size back first, so growing again sizes nothing and the
         ''' window stays hidden (a filter panel opened collapsed, then expanded, drawn empty). When this panel
         ''' scrolls and grows from width 0, the windows left hidden so in the panel around it (a filter panel's
-        ''' title, fields and buttons) are given their size again, which shows them.
+        ''' title, fields and buttons) are given their size again, which shows them. Such an event can also come
+        ''' after the panel was collapsed again (the first screen of a newly started program opened collapsed): the
+        ''' layout around the panel first gives the sizes it holds now, so a collapsed panel keeps no width and stays hidden.
         ''' </summary>
         Protected Overrides Sub OnSizeChanged(e As EventArgs)
             MyBase.OnSizeChanged(e)
@@ -287,6 +289,7 @@ Namespace Telerik.WinControls.UI
         Private Sub ShowAgain()
             Dim setWindowPos = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")?.GetMethod("SetWindowPos", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
             Dim area = If(Parent?.Parent, Parent)
+            area?.Parent?.PerformLayout()
             For Each control In {area}.Concat(Descendants(area)).Where(AddressOf IsLeftHidden).ToList()
                 setWindowPos?.Invoke(Nothing, {control.Handle, control.Left, control.Top, control.Width, control.Height})
             Next
