@@ -397,13 +397,16 @@ Public Class WinFormsScreenTests
         End Try
         Dim area = OnUI(_form, Function() CType(_form.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL), System.Windows.Forms.Control))
         Dim panel = OnUI(_form, Function() Descendants(area).OfType(Of Telerik.WinControls.UI.RadScrollablePanel)().First(Function(p) p.AutoScroll))
-        ' The X server's late report of the old sizes: Mono's window records take them and the controls read them back.
+        ' The collapsed windows' width (none), then the X server's late report of their old one: Mono's window records
+        ' take it and the controls read it back.
         Dim hwndType = GetType(System.Windows.Forms.Control).Assembly.GetType("System.Windows.Forms.Hwnd")
         Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static
         OnUI(_form, Function()
-                        For Each control In {area, panel.Parent, panel}
-                            hwndType.GetField("width", flags).SetValue(hwndType.GetMethod("ObjectFromHandle", flags).Invoke(Nothing, {control.Handle}), If(control Is area, RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL_WIDTH, 210))
-                            GetType(System.Windows.Forms.Control).GetMethod("UpdateBounds", flags, Nothing, Type.EmptyTypes, Nothing).Invoke(control, Nothing)
+                        For Each oldSize In {False, True}
+                            For Each control In {area, panel.Parent, panel}
+                                hwndType.GetField("width", flags).SetValue(hwndType.GetMethod("ObjectFromHandle", flags).Invoke(Nothing, {control.Handle}), If(Not oldSize, 0, If(control Is area, RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL_WIDTH, 210)))
+                                GetType(System.Windows.Forms.Control).GetMethod("UpdateBounds", flags, Nothing, Type.EmptyTypes, Nothing).Invoke(control, Nothing)
+                            Next
                         Next
                         Return True
                     End Function)
