@@ -110,6 +110,53 @@ Public Class WinFormsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' User Roles sorted by two header clicks (descending), then a name typed into the new row letter by letter: the
+    ''' name stays whole, the row takes its sorted place once another is entered, and the list filled again (Save) is sorted the same way.
+    ''' </summary>
+    <Fact>
+    Public Sub SortedGridTakesANewRowWholeAndStaysSortedWhenFilledAgain()
+        Dim grid As New RalnoRo.WinForms.Controls.Grids.Grid("Grid", GetType(InputColumns), Nothing, PermissionType.Editable) With {.IsInsertable = True}
+        Dim names = Function(values As String()) As DataTable
+                        Dim table As New DataTable
+                        table.Columns.Add("Name", GetType(String))
+                        For Each value In values
+                            table.Rows.Add(value)
+                        Next
+                        Return table
+                    End Function
+        Using form As New System.Windows.Forms.Form
+            form.Controls.Add(grid)
+            form.Show()
+            grid.RefreshGrid(names({"Admin", "Sales", "Operative", "System"}))
+            grid.ControlPermissions.RuntimePermissionType = PermissionType.Enabled
+            Dim view = CType(grid.Controls(0), Telerik.WinControls.UI.RadGridView).GridControl
+            Dim shown = Function() view.Rows.Cast(Of System.Windows.Forms.DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) Convert.ToString(r.Cells(0).Value)).ToArray()
+            For i = 1 To 2
+                GetType(System.Windows.Forms.DataGridView).GetMethod("OnColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellMouseEventArgs(0, -1, 0, 0, New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
+            Next
+            Assert.Equal({"System", "Sales", "Operative", "Admin"}, shown())
+            view.Focus()
+            Dim typeNewRow = Sub(name As String)
+                                 view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(0)
+                                 view.BeginEdit(True)
+                                 For Each c In name
+                                     view.EditingControl.Text &= c
+                                 Next
+                             End Sub
+            typeNewRow("Warehouse Lead")
+            ' Typed at the end, the list in its own order; entering another row sorts again with the cursor on it.
+            Assert.Equal({"Admin", "Sales", "Operative", "System", "Warehouse Lead"}, shown())
+            view.CurrentCell = view.Rows(1).Cells(0)
+            Assert.Equal({"Warehouse Lead", "System", "Sales", "Operative", "Admin"}, shown())
+            Assert.Equal("Sales", CStr(view.CurrentCell.Value))
+            ' Saved from the new row, the list filled again is sorted as its header shows.
+            typeNewRow("Night Shift")
+            grid.RefreshGrid(names({"Admin", "Night Shift", "Sales", "Warehouse Lead"}))
+            Assert.Equal({"Warehouse Lead", "Sales", "Night Shift", "Admin"}, shown())
+        End Using
+    End Sub
+
     Private Class PlaceColumns
         Public Shared ReadOnly Property StockLocationID As New RalnoRo.WinForms.Controls.Grids.GridColumn("StockLocationID", RalnoRo.WinForms.Controls.Grids.ColumnType.ComboBox, "Stock Location")
     End Class
@@ -330,6 +377,40 @@ Public Class WinFormsScreenTests
         Assert.Equal((1, 1), OnUI(_form, Function() (screen.Tabs.TabDock.DockWindows.Count, screen.ModelGroupItemGrid.Data.AsEnumerable().Count(Function(r) r.RowState = DataRowState.Added))))
         act(Sub() screen.ModelGroupItemCancelButton.ButtonControl.PerformClick())
         Assert.Equal(allTabs, shown())
+    End Sub
+
+    ''' <summary>
+    ''' Error Log opened with Auto-Collapse Filter Panel, then the late resize event of a newly started program (Mono's X11
+    ''' driver gives windows their old size back) reaches the collapsed filter panel: it keeps no width, so it is not drawn
+    ''' over the list.
+    ''' </summary>
+    <Fact>
+    Public Sub CollapsedFilterPanelGivenItsOldSizeBackIsNotDrawnOverTheList()
+        ' Built afresh, as in a newly started program (an earlier test may have left it open).
+        OpenScreen(Of GALROREN.Main.Screens.ErrorLog.List.Fields)(_form, Sub() ClickMenuItem("ErrorLog_List"))
+        _form.Invoke(Sub() _form.ExpireNextView())
+        RalnoRo.WinForms.Settings.WFSV.IsAutoCollapseFilterPanel = True
+        Try
+            OpenScreen(Of GALROREN.Main.Screens.ErrorLog.List.Fields)(_form, Sub() ClickMenuItem("ErrorLog_List"))
+        Finally
+            RalnoRo.WinForms.Settings.WFSV.IsAutoCollapseFilterPanel = False
+        End Try
+        Dim area = OnUI(_form, Function() CType(_form.ScreenDock.GetLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL), System.Windows.Forms.Control))
+        Dim panel = OnUI(_form, Function() Descendants(area).OfType(Of Telerik.WinControls.UI.RadScrollablePanel)().First(Function(p) p.AutoScroll))
+        ' The collapsed windows' width (none), then the X server's late report of their old one: Mono's window records
+        ' take it and the controls read it back.
+        Dim hwndType = GetType(System.Windows.Forms.Control).Assembly.GetType("System.Windows.Forms.Hwnd")
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static
+        OnUI(_form, Function()
+                        For Each oldSize In {False, True}
+                            For Each control In {area, panel.Parent, panel}
+                                hwndType.GetField("width", flags).SetValue(hwndType.GetMethod("ObjectFromHandle", flags).Invoke(Nothing, {control.Handle}), If(Not oldSize, 0, If(control Is area, RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL_WIDTH, 210)))
+                                GetType(System.Windows.Forms.Control).GetMethod("UpdateBounds", flags, Nothing, Type.EmptyTypes, Nothing).Invoke(control, Nothing)
+                            Next
+                        Next
+                        Return True
+                    End Function)
+        WaitUntil(Function() OnUI(_form, Function() area.Width) = 0, "the collapsed filter panel to keep no width")
     End Sub
 
     ''' <summary>Client Report Text with typing not yet saved: a click on another tab is refused and the typing stays;
