@@ -18,7 +18,8 @@ RETURNS numeric LANGUAGE sql STABLE AS $$
                      AND (v.todate IS NULL OR v.todate >= current_date) ORDER BY v.fromdate DESC LIMIT 1), 0)
 $$;
 
--- The Asset Check In lines of a consignment order's checked-in assets (every order's when NULL) that have none.
+-- The Asset Check In lines of a consignment order's checked-in assets (every order's when NULL) that have none, in the
+-- order's line order.
 CREATE FUNCTION dbo.ClientInvoiceLine_AddAssetActivity(SalesOrderID integer)
 RETURNS void LANGUAGE sql AS $$
     INSERT INTO dbo.clientinvoiceline (clientid, salesorderid, salesorderno, assetid, assetserialno, assettypeid, assetmodelid,
@@ -29,7 +30,8 @@ RETURNS void LANGUAGE sql AS $$
     FROM dbo.salesorderline l JOIN dbo.salesorder o ON o.salesorderid = l.salesorderid
     WHERE l.checkedindate IS NOT NULL AND ($1 IS NULL OR l.salesorderid = $1)
       AND NOT EXISTS (SELECT 1 FROM dbo.clientinvoiceline x WHERE x.invoicelinetypeid = 38 AND x.salesorderid = l.salesorderid
-                      AND upper(x.assetserialno) = upper(l.assetserialno));
+                      AND upper(x.assetserialno) = upper(l.assetserialno))
+    ORDER BY l.salesorderlineid;
 $$;
 
 -- Prices the lines not on an approved statement: of the invoice given, else every such line.
