@@ -76,7 +76,7 @@ RETURNS SETOF dbo."usp_getasset_missingstocklocationid_row" LANGUAGE sql STABLE 
                  l.consignmentclientid, coalesce(l.ownerclientid, a.ownerclientid) AS ownerclientid, l.salesorderlineid,
                  coalesce(l.servicecontractid, a.servicecontractid) AS servicecontractid, coalesce(l.trafficlightid, a.trafficlightid) AS trafficlightid,
                  coalesce(l.manufacturerid, a.manufacturerid) AS manufacturerid, l.assetmatchtypeid,
-                 (SELECT o.weighbridgeticketname FROM dbo.salesorder o WHERE o.salesorderid = l.salesorderid) AS weighbridgeticketname, -- its order's receipt ref
+                 dbo.SalesOrderLine_ReceiptRef(l) AS weighbridgeticketname, -- its order's receipt ref (251)
                  coalesce(l.compositedeliverydate, l.checkedindate) AS deliverydate, l.badgeclientid, l.labelclientid,
                  a.lastprocessedbyuid, a.lastprocessedtext,
                  coalesce(a.lastprocesseddatetime, l.checkedindatetime, l.checkedindate::timestamp) AS processed,
