@@ -358,6 +358,7 @@ Public Class InvoicingTests
     Assert.Equal({"Storage Per Pallet Per Week", cage}, {pallet.Field(Of String)("INVOICELINETYPENAME"), pallet.Field(Of String)("LASTSTOCKLOCATIONNAME")})
     Assert.Equal({"Storage Per Asset Per Week"}, dal.ClientInvoiceLine_AssetStorage.Get(invoiceId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("INVOICELINETYPENAME")))
     Assert.Equal(250D, dal.ClientInvoiceLine_CostPlusTransport.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single().Field(Of Decimal)("ITEMCOST"))
+    Assert.Empty(dal.ClientInvoiceLine_MonthlyFee.Get(invoiceId).Data.Rows)
   End Sub
 
   ''' <summary>

@@ -34,7 +34,8 @@ RETURNS SETOF dbo."usp_getassetprecheckin_list_row" LANGUAGE sql STABLE AS $$
     ORDER BY t."assetprecheckinid"
 $$;
 
--- Silos/ClientInvoiceLine_MonthlyFee
+-- Silos/ClientInvoiceLine_MonthlyFee: the statement's monthly lines (45 Monthly Fees, 61 Monthly Credit, 62 Monthly Insurance
+-- Premium; as usp_GetClientInvoice_List's HasMonthlyFee).
 CREATE TYPE dbo."usp_getclientinvoiceline_monthlyfee_row" AS ("clientinvoiceid" integer, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "clientprice" numeric);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_monthlyfee"("clientinvoiceid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoiceline_monthlyfee_row" LANGUAGE sql STABLE AS $$
@@ -45,7 +46,7 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_monthlyfee_row" LANGUAGE sql STABLE 
            t."processeddate",
            t."clientprice"
     FROM dbo."clientinvoiceline" t
-    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1)
+    WHERE ($1 IS NULL OR t."clientinvoiceid" = $1) AND t."invoicelinetypeid" IN (45, 61, 62)
     ORDER BY t."clientinvoicelineid"
 $$;
 
