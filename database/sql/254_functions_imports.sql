@@ -299,7 +299,7 @@ $$;
 CREATE FUNCTION dbo.SalesOrderLine_OwnerRepatLine(OwnerClientID integer, AssetSerialNo text)
 RETURNS SETOF dbo.salesorderline LANGUAGE sql STABLE AS $$
     SELECT l.* FROM dbo.salesorderline l
-    WHERE upper(l.assetserialno) = upper($2) AND coalesce(l.ownerclientid, l.compositeownerclientid) = $1
+    WHERE upper(l.assetserialno) = upper($2) AND dbo.SalesOrderLine_OwnerClientID(l) = $1
       AND dbo.SalesOrderLine_IsInStock(l) AND l.repatassetdecisionid IS NOT NULL
 $$;
 

@@ -81,7 +81,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_missingfilerefid_row" LANGUAGE sql STAB
            t."salesorderlineid",
            (SELECT x."servicecontractname" FROM dbo."servicecontract" x WHERE x."servicecontractid" = t."servicecontractid"),
            t."trafficlightid",
-           coalesce(t.weighbridgeticketname, (SELECT o.weighbridgeticketname FROM dbo.salesorder o WHERE o.salesorderid = t.salesorderid)),
+           dbo.SalesOrderLine_ReceiptRef(t),
            t."checkedindate",
            t."stockcagestocklocationname",
            t."stocklayerstocklocationname",

@@ -52,7 +52,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_row" LANGUAGE sql STABLE AS $$
            t.originalmanufacturerid, t.originalmanufactureyear, t.clientpalletref, t.originalservicecontractid, t.suggestedownerclientid,
            t.assetmodelname, t.assettypename, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid),
            t.dispatchorderid, coalesce(t.dispatchordernotext, o.dispatchordernotext), t.hascheckinphoto,
-           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = coalesce(t.ownerclientid, t.compositeownerclientid)),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = dbo.SalesOrderLine_OwnerClientID(t)),
            t.servicecontractfullname, t.stockcagestocklocationid, t.trafficlightid,
            coalesce(o.isavailabletoprocess AND t.dispatchapprovedstatusid = 1, false), t.isrepatriation,
            (SELECT x.failurecategoryname FROM dbo.failurecategory x WHERE x.failurecategoryid = t.criticalfailurecategoryid),
@@ -224,7 +224,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_assetserialnolist_row" LANGUAGE sql STA
            t.manufacturername, t.manufactureyear, (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.originalassetmodelid),
            (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.originalassettypeid),
            (SELECT x.manufacturername FROM dbo.manufacturer x WHERE x.manufacturerid = t.originalmanufacturerid), t.originalmanufactureyear,
-           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = coalesce(t.ownerclientid, t.compositeownerclientid)), t.salesorderid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = dbo.SalesOrderLine_OwnerClientID(t)), t.salesorderid,
            t.salesorderno, t.salesorderlineid,
            (SELECT x.servicecontractfullname FROM dbo.servicecontract x WHERE x.servicecontractid = t.originalservicecontractid),
            t.servicecontractfullname, t.checkedindate, (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.suggestedownerclientid)
