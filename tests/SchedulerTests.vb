@@ -280,7 +280,7 @@ Public Class SchedulerTests
   ''' <summary>
   ''' SecurityRefresh (596) on PostgreSQL roles, run by the scheduler stand-in under its own login: a user with no
   ''' login gets one, joins its role's SQL role and is e-mailed a temporary password that logs in; an inactive
-  ''' user's login is no longer a user of the database.
+  ''' user's login is no longer a user of the database, and its log-in is refused as inactive.
   ''' </summary>
   <Fact>
   Public Sub SecurityRefreshMakesMissingLoginsAndDropsInactiveUsers()
@@ -304,6 +304,8 @@ Public Class SchedulerTests
     End Using
     Assert.True(CBool(Scalar("SELECT dbo.fn_IsRoleMember(@p0, 'db_operative')", "galroren_new" & suffix)))
     Assert.False(CBool(Scalar("SELECT dbo.fn_IsRoleMember(@p0, 'galroren_users')", "galroren_left" & suffix)))
+    Assert.Equal("Your account is inactive, please contact your administrator", GALROREN.Common.Helpers.SecurityHelper.VerifyLogin("left" & suffix,
+                 CStr(Scalar("SELECT TemporaryPassword FROM dbo.DBUser WHERE DBUserID = @p0", leftID)), "test-device", _db.SecurityWebServiceURL).ErrorMessage)
   End Sub
 
   ''' <summary>A user added as Users' Add User saves one is e-mailed its temporary password by the security job the save queued.</summary>

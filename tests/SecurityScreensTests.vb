@@ -145,8 +145,8 @@ Public Class SecurityScreensTests
     ' Made inactive in the editor: the security job that keeps the login's role memberships in step with Active is queued.
     Dim queued = Function() CInt(RunSql(_db, "SELECT count(*) FROM dbo.DBScheduleJobQueue q JOIN dbo.DBScheduleJob j ON j.JobID = q.JobID WHERE j.JobDefID = 596"))
     Dim before = queued()
-    fields = OpenDialog(Of GALROREN.Main.Screens.DBUser.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.DBUser.Editor.Configuration), New GALROREN.Main.Screens.DBUser.Editor.SpawnParameters With {
-                                                                     .DBUserID = user.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.DBUser_ByUserName.Fields.DBUSERID)}))
+    Dim id = user.Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.DBUser_ByUserName.Fields.DBUSERID)
+    fields = OpenDialog(Of GALROREN.Main.Screens.DBUser.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.DBUser.Editor.Configuration), New GALROREN.Main.Screens.DBUser.Editor.SpawnParameters With {.DBUserID = id}))
     dialog = App.MainForm.CurrentDialog
     OnUI(dialog, Function()
                    fields.IsActiveCheckBox.IsChecked = False
@@ -154,6 +154,9 @@ Public Class SecurityScreensTests
                  End Function)
     Press(dialog, fields.MainSaveButton)
     WaitUntil(Function() queued() > before, "the security job")
+    ' Before that job has run, the user's log-in is refused as inactive (SchedulerTests: after it).
+    Dim password = APSV.DataLayer.DBUser.Get(id).Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.DBUser.Fields.TEMPORARYPASSWORD)
+    Assert.Equal("Your account is inactive, please contact your administrator", SecurityHelper.VerifyLogin(name, password, "test-device", _db.SecurityWebServiceURL).ErrorMessage)
   End Sub
 
   ''' <summary>The User editor of an Admin user shows the user's own role, so its required role is filled.</summary>

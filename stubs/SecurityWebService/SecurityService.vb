@@ -111,7 +111,8 @@ Namespace Global.SecurityWebServiceStandIn
         ''' VerifyLoginModel in, VerifyLoginResult out. The password is right when PostgreSQL accepts it for the
         ''' user's login role (AppNamespace_UserName). A user whose row has HasTwoFactor gets
         ''' IsTwoFactorAccessCodeRequired until a valid access code comes with the call, unless the device is trusted.
-        ''' A login that needs no more is recorded through usp_Permissions_ProcessLogin, as the user.
+        ''' A login that needs no more is recorded through usp_Permissions_ProcessLogin, as the user. The user's row is
+        ''' read through the service's own login: the security job takes an inactive user's login out of the database.
         ''' </summary>
         Private Function VerifyLogin(model As JObject) As Object
             Dim userName As String = Text(model, "UserName")
@@ -123,8 +124,8 @@ Namespace Global.SecurityWebServiceStandIn
             Dim config As DataRow = ConfigRow()
             Dim loginName As String = LoginNameOf(userName, config)
 
-            Using conn As NpgsqlConnection = OpenAs(loginName, password, "The username or password is incorrect")
-                Dim users As DataTable = Query(conn, "SELECT * FROM dbo.usp_permissions_getdbuser_byusername(compositeusername => @compositeusername)",
+            Using conn As NpgsqlConnection = OpenAs(loginName, password, "The username or password is incorrect"), service As NpgsqlConnection = OpenService()
+                Dim users As DataTable = Query(service, "SELECT * FROM dbo.usp_permissions_getdbuser_byusername(compositeusername => @compositeusername)",
                                                P("compositeusername", NpgsqlDbType.Text, userName))
                 If users.Rows.Count <> 1 Then Throw New ServiceError("The username or password is incorrect")
                 Dim user As DataRow = users.Rows(0)
