@@ -483,6 +483,26 @@ Public Class OrdersTests
     Assert.Equal({CStr(Scalar(_db, "SELECT SalesOrderNo FROM dbo.SalesOrder WHERE SalesOrderID = @p0", b)), cage, cage & " - L1"}, {pending.Field(Of String)("PendingTransferSalesOrderNo"), pending.Field(Of String)("StockCageStockLocationName"), pending.Field(Of String)("StockLayerStockLocationFullName")})
   End Sub
 
+  ''' <summary>Repatriation Transfer: the lines offered are the Repatriated From client's in stock on its own orders that the
+  ''' new consignment client owns (its own owner, else its composite owner), for the transfer order; Add All Assets for
+  ''' Transfer adds just those.</summary>
+  <Fact>
+  Public Sub RepatriationTransferOffersAndAddsTheNewOwnersLinesInStock()
+    Dim dal = OpenDataLayer(_db)
+    Dim a = NewOrder(_db, "Repat from " & Guid.NewGuid().ToString("N"))
+    Dim owner = NewOrder(_db, "Repat owner " & a.ClientID)
+    Dim serials = {"RT1-", "RT2-", "RT3-"}.Select(Function(x) x & a.SalesOrderID).ToArray()
+    CheckIn(dal, a.SalesOrderID, NewCage(_db), serials)
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET OwnerClientID = @p1 WHERE AssetSerialNo = @p0", serials(0), owner.ClientID)
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET CompositeOwnerClientID = @p1 WHERE AssetSerialNo = @p0", serials(1), owner.ClientID)
+    Dim offered = dal.SalesOrderLine_RepatriationTransferList.Get(OwnerClientID:=owner.ClientID, SalesOrderID:=owner.SalesOrderID, ConsignmentClientID:=a.ClientID).Data.AsEnumerable()
+    Assert.Equal(serials.Take(2), offered.Select(Function(r) r.Field(Of String)("AssetSerialNo")))
+    Assert.All(offered, Sub(r) Assert.Equal({owner.SalesOrderID, a.SalesOrderID, owner.ClientID}, {r.Field(Of Integer)("SalesOrderID"), r.Field(Of Integer)("CurrentSalesOrderID"), r.Field(Of Integer)("OwnerClientID")}))
+
+    Assert.True(dal.SalesOrderTransferLine_AddAllRepatriation.Execute(SalesOrderID:=owner.SalesOrderID, OwnerClientID:=owner.ClientID, ConsignmentClientID:=a.ClientID).Success)
+    Assert.Equal(String.Join(",", serials.Take(2)), Scalar(_db, "SELECT string_agg(AssetSerialNo, ',' ORDER BY SalesOrderLineID) FROM dbo.SalesOrderTransferLine WHERE SalesOrderID = @p0", owner.SalesOrderID))
+  End Sub
+
   ''' <summary>A consignment order as Add Consignment and Order Details save it: when it was ordered, who added and last
   ''' updated it; on a load without dates of its own, the load's scheduled dates (Details and the list); a Service Contract
   ''' Transfer of an Owner client by invoice group reads as an open transfer, not incoming nor receivable, its transfer

@@ -495,3 +495,25 @@ RETURNS SETOF dbo."usp_getsalesorderline_servicecontracttransferlist_row" LANGUA
       AND (NOT coalesce($8, false) OR t.pendingtransfersalesorderid IS NULL)
     ORDER BY t.salesorderlineid
 $$;
+
+-- Silos/SalesOrderLine_RepatriationTransferList (a Repatriation Transfer order's lines to add): the Repatriated From
+-- client's lines in stock that the new consignment client owns (SalesOrderLine_OwnerClientID, 251: its own owner, else its
+-- composite owner), as Add All Repatriation takes them: the Service Contract Transfer list's lines by the same filters,
+-- of that owner, in that handling unit; each with its owner and handling unit.
+CREATE TYPE dbo."usp_getsalesorderline_repatriationtransferlist_row" AS ("assetid" integer, "assetmatchtypename" text, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assetstatusname" text, "assettypeid" integer, "assettypename" text, "badgeclientname" text, "consignmentclientname" text, "currentsalesorderid" integer, "currentservicecontractid" integer, "currentservicecontractname" text, "filterassetstatusid" integer, "isnotpendingtransfer" boolean, "ispendingtransfer" boolean, "isselected" boolean, "labelclientname" text, "locationid" integer, "manufacturerid" integer, "manufacturername" text, "ownerclientid" integer, "ownerclientname" text, "pendingtransfersalesorderid" integer, "pendingtransfersalesorderno" text, "salesorderid" integer, "salesorderlineid" integer, "salesorderno" integer, "stockcagestocklocationname" text, "trafficlightid" integer, "consignmentclientid" integer, "handlingunitstocklocationname" text, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "stocklayerstocklocationfullname" text);
+CREATE FUNCTION dbo."usp_getsalesorderline_repatriationtransferlist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "currentsalesorderid" integer DEFAULT NULL, "currentservicecontractid" integer DEFAULT NULL, "filterassetstatusid" integer DEFAULT NULL, "isnotpendingtransfer" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "ownerclientid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "stockcagestocklocationname" text DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL)
+RETURNS SETOF dbo."usp_getsalesorderline_repatriationtransferlist_row" LANGUAGE sql STABLE AS $$
+    SELECT s.assetid, s.assetmatchtypename, s.assetmodelid, s.assetmodelname, s.assetserialno, s.assetstatusname, s.assettypeid,
+           s.assettypename, s.badgeclientname, s.consignmentclientname, s.currentsalesorderid, s.currentservicecontractid,
+           s.currentservicecontractname, s.filterassetstatusid, s.isnotpendingtransfer, s.ispendingtransfer, s.isselected,
+           s.labelclientname, s.locationid, s.manufacturerid, s.manufacturername, dbo.SalesOrderLine_OwnerClientID(t),
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = dbo.SalesOrderLine_OwnerClientID(t)),
+           s.pendingtransfersalesorderid, s.pendingtransfersalesorderno, s.salesorderid, s.salesorderlineid, s.salesorderno,
+           s.stockcagestocklocationname, s.trafficlightid, s.consignmentclientid, dbo.SalesOrderLine_HandlingUnitName(t),
+           s.criticalfailurecategoryid, s.criticalfailurecategoryname, s.stocklayerstocklocationfullname
+    FROM dbo."usp_getsalesorderline_servicecontracttransferlist"($1, $2, $3, $13, $4, $5, $6, $7, $8, $9, $11, $12, $15) s
+    JOIN dbo.salesorderline t ON t.salesorderlineid = s.salesorderlineid
+    WHERE ($10 IS NULL OR dbo.SalesOrderLine_OwnerClientID(t) = $10)
+      AND ($14 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(t)) = upper(btrim($14)))
+    ORDER BY s.salesorderlineid
+$$;
