@@ -323,8 +323,9 @@ Public Class InvoicingTests
   ''' <summary>
   ''' Invoiceable Activity's breakdown shows an invoice line's contract, storage dates and days and place as its asset's rows hold
   ''' them, and its Service Contract and Stock Item Ref filters find it; a Storage Per Asset line links to the asset's storage. The
-  ''' statement's files follow its kinds of line: the pallet storage, asset storage and cost plus transport exports each hold their
-  ''' own lines, the cost plus one with its order's transport cost.
+  ''' statement's files follow its kinds of line: the pallet storage, asset storage, cost plus transport and asset activity exports
+  ''' each hold their own lines; the order's transport cost is its Transport Inbound Cost Plus Basis line, priced at that cost with
+  ''' the client's markup.
   ''' </summary>
   <Fact>
   Public Sub BreakdownShowsWhatTheAssetHoldsAndEachStatementExportKeepsToItsLines()
@@ -335,11 +336,13 @@ Public Class InvoicingTests
     Dim contractId = CInt(OrdersData.Scalar(_db, "INSERT INTO dbo.ServiceContract (ClientID, ServiceContractName, AssetTypeID) VALUES (@p0, 'STORE-SC', 1) RETURNING ServiceContractID", order.ClientID))
     OrdersData.Scalar(_db, "UPDATE dbo.Asset SET ServiceContractID = @p0 WHERE AssetSerialNo = 'STORE-1'", contractId)
     OrdersData.Scalar(_db, "UPDATE dbo.SalesOrder SET TransportCost = 250 WHERE SalesOrderID = @p0", order.SalesOrderID)
-    ' a Storage Per Pallet Per Week, a Storage Per Asset Per Week and a Transport Inbound Cost Plus Basis line of the order
+    ' a Storage Per Pallet Per Week and a Storage Per Asset Per Week line of the order
     OrdersData.Scalar(_db, "INSERT INTO dbo.ClientInvoiceLine (ClientID, SalesOrderID, AssetID, InvoiceLineTypeID, ItemQty, ProcessedDate, FromDate, ToDate, LastStockLocationName) " &
-                           "SELECT @p0, @p1, CASE WHEN t = 46 THEN (SELECT AssetID FROM dbo.Asset WHERE AssetSerialNo = 'STORE-1') END, t, 1, current_date, current_date - 6, current_date, @p2 FROM unnest(ARRAY[47, 46, 54]) t", order.ClientID, order.SalesOrderID, cage)
+                           "SELECT @p0, @p1, CASE WHEN t = 46 THEN (SELECT AssetID FROM dbo.Asset WHERE AssetSerialNo = 'STORE-1') END, t, 1, current_date, current_date - 6, current_date, @p2 FROM unnest(ARRAY[47, 46]) t", order.ClientID, order.SalesOrderID, cage)
     Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
     Assert.True(dal.ClientPriceItem.Save(5D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, 38, Nothing).Success)
+    Dim markupId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 54, Nothing).ReturnValue)
+    Assert.True(dal.ClientPriceItem.Save(Nothing, markupId, Nothing, Date.Today.AddDays(-1), 10D, order.ClientID, 54, Nothing).Success)
     Assert.True(dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing).Success)
     Dim invoiceId = CInt(OrdersData.Scalar(_db, "SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID))
 
@@ -357,8 +360,68 @@ Public Class InvoicingTests
     Dim pallet = dal.ClientInvoiceLine_PalletStorage.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single()
     Assert.Equal({"Storage Per Pallet Per Week", cage}, {pallet.Field(Of String)("INVOICELINETYPENAME"), pallet.Field(Of String)("LASTSTOCKLOCATIONNAME")})
     Assert.Equal({"Storage Per Asset Per Week"}, dal.ClientInvoiceLine_AssetStorage.Get(invoiceId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("INVOICELINETYPENAME")))
-    Assert.Equal(250D, dal.ClientInvoiceLine_CostPlusTransport.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single().Field(Of Decimal)("ITEMCOST"))
+    Dim transport = dal.ClientInvoiceLine_CostPlusTransport.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal({250D, 275D}, {transport.Field(Of Decimal)("ITEMCOST"), transport.Field(Of Decimal)("LINEPRICEEXCVAT")})
     Assert.Empty(dal.ClientInvoiceLine_MonthlyFee.Get(invoiceId).Data.Rows)
+    Assert.Equal({"Asset Check In"}, dal.ClientInvoiceLine_AssetActivity.Get(invoiceId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("INVOICELINETYPENAME")))
+  End Sub
+
+  ''' <summary>
+  ''' A processed service step whose service item names an invoice line type is one asset activity line of that type, named by
+  ''' its step, on the order's statement and priced at the client's price; the line refresh (job 714) makes it no second time.
+  ''' </summary>
+  <Fact>
+  Public Sub ProcessedStepIsAnActivityLineOfItsServiceItemsLineType()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Step client")
+    Dim contractId = dal.ServiceContract.Save(Nothing, Nothing, True, Nothing, Nothing, "STEP-SC", Nothing, False, Nothing, True).ReturnValue
+    Assert.True(dal.ServiceItem.Save(contractId, Nothing, "Step visual", 1, False, False, False, Nothing, Nothing, True, 1).Success)
+    Dim lineId = dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:="STEP-1", ServiceContractID:=contractId,
+                                                    StockCageStockLocationName:=NewCage(_db), StockLayerStockLocationName:="1").ReturnValue
+    Assert.True(dal.SalesOrderLine_AssetServiceItemCalcTotals.Execute(False, lineId, Nothing).Success) ' its steps
+    Dim stepId = dal.AssetServiceItem_List.Get(Nothing, lineId).Data.Rows(0).Field(Of Integer)("ASSETSERVICEITEMID")
+    Assert.True(dal.AssetServiceItem.Save(stepId, "no marks", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).Success)
+    For Each t In {38, 1}
+      Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, t, Nothing).ReturnValue)
+      Assert.True(dal.ClientPriceItem.Save(t + 2D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, t, Nothing).Success)
+    Next
+
+    Assert.True(dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing).Success)
+    Dim job = GALROREN.Common.Jobs.JobManager.Execute(Nothing, Constants.Enums.DBScheduleJobDef.ExecProcClientInvoiceLineRefresh, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(job.Result = Constants.Enums.EventStatus.Success, job.JobErrorMessage)
+    Dim lines = dal.ClientInvoiceLine.Get(SalesOrderID:=order.SalesOrderID).Data.AsEnumerable().ToList()
+    Assert.Equal({38, 1}, lines.Select(Function(r) r.Field(Of Integer)("INVOICELINETYPEID")))
+    Dim stepLine = lines(1)
+    Assert.Equal({"Step visual", "On Statement"}, {stepLine.Field(Of String)("SERVICEITEMNAME"), stepLine.Field(Of String)("CLIENTINVOICELINESTATUSNAME")})
+    Assert.Equal((3D, True), (stepLine.Field(Of Decimal)("CLIENTPRICE"), stepLine.Field(Of Boolean)("ISASSETACTIVITY")))
+  End Sub
+
+  ''' <summary>
+  ''' A dispatch load order's transport cost is, once its load is dispatched, a Transport Outbound Cost Plus Basis line on the order
+  ''' of its asset, priced at that cost with the client's markup, so the order's statement can be confirmed.
+  ''' </summary>
+  <Fact>
+  Public Sub DispatchedLoadsTransportCostIsPricedAtItsCostWithTheMarkup()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Outbound client")
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), "OUT-1")
+    Dim dispatchOrderId = CInt(OrdersData.Scalar(_db, "INSERT INTO dbo.DispatchOrder (ConsignmentClientID, DispatchOrderNo) VALUES (@p0, @p0) RETURNING DispatchOrderID", order.ClientID))
+    Dim loadId = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDE", Nothing, False).ReturnValue)
+    OrdersData.Scalar(_db, "UPDATE dbo.SalesOrderLine SET DispatchOrderID = @p0, DispatchLoadID = @p1, DispatchApprovedStatusID = 3 WHERE SalesOrderID = @p2", dispatchOrderId, loadId, order.SalesOrderID) ' picked onto the load
+    Assert.True(dal.DispatchLoadOrder.Save(loadId, Nothing, dispatchOrderId, 40D).Success)
+    Assert.True(dal.DispatchLoad_Dispatch.Execute(loadId).Success)
+    For Each t In {38, 55}
+      Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, t, Nothing).ReturnValue)
+      Assert.True(dal.ClientPriceItem.Save(If(t = 38, 5D, CType(Nothing, Decimal?)), priceId, Nothing, Date.Today.AddDays(-1), If(t = 55, 25D, CType(Nothing, Decimal?)), order.ClientID, t, Nothing).Success)
+    Next
+
+    Assert.True(dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing).Success)
+    Dim invoiceId = CInt(OrdersData.Scalar(_db, "SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID))
+    Dim transport = dal.ClientInvoiceLine_CostPlusTransport.Get(invoiceId).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal({40D, 50D}, {transport.Field(Of Decimal)("ITEMCOST"), transport.Field(Of Decimal)("LINEPRICEEXCVAT")})
+    Assert.Equal(loadId, transport.Field(Of Integer)("DISPATCHLOADNO"))
+    Assert.True(dal.ClientInvoice_StatementConfirmed.Execute(invoiceId).Success)
+    Assert.Equal(55D, Invoice(dal, invoiceId).Field(Of Decimal)("TotalPriceExcVAT"))
   End Sub
 
   ''' <summary>

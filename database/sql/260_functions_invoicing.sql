@@ -1,8 +1,9 @@
 -- Invoicing (Client Prices, Client Statements/Invoices, Invoiceable Activity), written by hand. An invoice
 -- line (ClientInvoiceLine) is a client's priced activity: a checked-in asset of a consignment order gives an
--- Asset Check In line (invoice line type 38). Its price is the client price item of the client, line type
--- (and asset type or model where the price names one) in force on the line's processed date; a line with none
--- is Missing Prices. An invoice (statement) takes a consignment order's, an invoice group's or no lines
+-- Asset Check In line (invoice line type 38), a processed service step one of its service item's line type, a
+-- transport cost a Transport Cost Plus Basis line (54, 55). Its price is the client price item of the client, line type
+-- (and asset type or model where the price names one) in force on the line's processed date (a cost plus line's: its
+-- cost with the item's markup added); a line with none is Missing Prices. An invoice (statement) takes a consignment order's, an invoice group's or no lines
 -- (manual); its totals are the sum of its lines plus its debit lines less its credit lines, with VAT at the
 -- current VAT rate. 210_functions_silos.sql leaves these procedures to this file.
 
@@ -18,20 +19,67 @@ RETURNS numeric LANGUAGE sql STABLE AS $$
                      AND (v.todate IS NULL OR v.todate >= current_date) ORDER BY v.fromdate DESC LIMIT 1), 0)
 $$;
 
--- The Asset Check In lines of a consignment order's checked-in assets (every order's when NULL) that have none, in the
--- order's line order.
+-- The activity lines of a consignment order (every order's when NULL) that it has none of yet, in the order's line order:
+-- an Asset Check In line (type 38) per checked-in asset and one of its service item's line type per processed service
+-- step (one per asset and line type, as the check-in's); a Transport Inbound Cost Plus Basis line (54) for an order with a
+-- transport cost once its assets are checked in, and a Transport Outbound Cost Plus Basis line (55) per dispatch load
+-- order with a transport cost once its load is dispatched, on the order of its first asset.
 CREATE FUNCTION dbo.ClientInvoiceLine_AddAssetActivity(SalesOrderID integer)
 RETURNS void LANGUAGE sql AS $$
     INSERT INTO dbo.clientinvoiceline (clientid, salesorderid, salesorderno, assetid, assetserialno, assettypeid, assetmodelid,
-            invoicelinetypeid, itemqty, processeddate, processeddatetime, fromdate, todate, isassetactivity, consignmentclientname)
+            invoicelinetypeid, itemqty, processeddate, processeddatetime, fromdate, todate, isassetactivity, servicecontractid,
+            serviceitemname, consignmentclientname)
     SELECT o.consignmentclientid, l.salesorderid, o.salesorderno, l.assetid, l.assetserialno, l.assettypeid, l.assetmodelid,
-           38, 1, l.checkedindate, l.checkedindate, l.checkedindate, l.checkedindate, true,
-           (SELECT c.clientname FROM dbo.client c WHERE c.clientid = o.consignmentclientid)
-    FROM dbo.salesorderline l JOIN dbo.salesorder o ON o.salesorderid = l.salesorderid
+           a.invoicelinetypeid, 1, a.processeddatetime::date, a.processeddatetime, a.processeddatetime::date, a.processeddatetime::date, true,
+           a.servicecontractid, a.serviceitemname, (SELECT c.clientname FROM dbo.client c WHERE c.clientid = o.consignmentclientid)
+    FROM (SELECT DISTINCT ON (x.salesorderlineid, x.invoicelinetypeid) x.*
+          FROM (SELECT l.salesorderlineid, 38 AS invoicelinetypeid, l.checkedindate::timestamp AS processeddatetime,
+                       NULL::integer AS servicecontractid, NULL::text AS serviceitemname
+                FROM dbo.salesorderline l WHERE l.checkedindate IS NOT NULL
+                UNION ALL
+                SELECT s.salesorderlineid, i.invoicelinetypeid, s.processeddatetime, s.servicecontractid, i.serviceitemname
+                FROM dbo.assetserviceitem s JOIN dbo.serviceitem i ON i.serviceitemid = s.serviceitemid
+                WHERE s.processeddatetime IS NOT NULL AND i.invoicelinetypeid IS NOT NULL) x
+          ORDER BY x.salesorderlineid, x.invoicelinetypeid, x.processeddatetime) a
+    JOIN dbo.salesorderline l ON l.salesorderlineid = a.salesorderlineid JOIN dbo.salesorder o ON o.salesorderid = l.salesorderid
     WHERE l.checkedindate IS NOT NULL AND ($1 IS NULL OR l.salesorderid = $1)
-      AND NOT EXISTS (SELECT 1 FROM dbo.clientinvoiceline x WHERE x.invoicelinetypeid = 38 AND x.salesorderid = l.salesorderid
+      AND NOT EXISTS (SELECT 1 FROM dbo.clientinvoiceline x WHERE x.invoicelinetypeid = a.invoicelinetypeid AND x.salesorderid = l.salesorderid
                       AND upper(x.assetserialno) = upper(l.assetserialno))
-    ORDER BY l.salesorderlineid;
+    ORDER BY l.salesorderlineid, a.processeddatetime;
+    INSERT INTO dbo.clientinvoiceline (clientid, salesorderid, salesorderno, dispatchloadid, dispatchloadno, dispatchorderno,
+            invoicelinetypeid, itemqty, processeddate, processeddatetime, fromdate, todate, istransportinboundcostplusbasis,
+            istransportoutboundcostplusbasis, consignmentclientname)
+    SELECT o.consignmentclientid, o.salesorderid, o.salesorderno, t.dispatchloadid, t.dispatchloadno, t.dispatchorderno,
+           t.invoicelinetypeid, 1, t.processeddate, t.processeddate, t.processeddate, t.processeddate, t.invoicelinetypeid = 54,
+           t.invoicelinetypeid = 55, (SELECT c.clientname FROM dbo.client c WHERE c.clientid = o.consignmentclientid)
+    FROM (SELECT l.salesorderid, 54 AS invoicelinetypeid, NULL::integer AS dispatchloadid, NULL::integer AS dispatchloadno,
+                 NULL::integer AS dispatchorderno, min(l.checkedindate) AS processeddate
+          FROM dbo.salesorderline l JOIN dbo.salesorder x ON x.salesorderid = l.salesorderid
+          WHERE l.checkedindate IS NOT NULL AND coalesce(x.transportcost, 0) <> 0
+          GROUP BY l.salesorderid
+          UNION ALL
+          SELECT (SELECT l.salesorderid FROM dbo.salesorderline l WHERE l.dispatchloadid = lo.dispatchloadid
+                  AND l.dispatchorderid = lo.dispatchorderid ORDER BY l.salesorderlineid LIMIT 1),
+                 55, d.dispatchloadid, d.dispatchloadno, r.dispatchorderno, d.dispatchdate
+          FROM dbo.dispatchloadorder lo JOIN dbo.dispatchload d ON d.dispatchloadid = lo.dispatchloadid
+          JOIN dbo.dispatchorder r ON r.dispatchorderid = lo.dispatchorderid
+          WHERE d.filterdispatchloadstatusid = 3 AND coalesce(lo.transportcost, 0) <> 0) t
+    JOIN dbo.salesorder o ON o.salesorderid = t.salesorderid
+    WHERE ($1 IS NULL OR o.salesorderid = $1)
+      AND NOT EXISTS (SELECT 1 FROM dbo.clientinvoiceline x WHERE x.invoicelinetypeid = t.invoicelinetypeid AND x.salesorderid = o.salesorderid
+                      AND x.dispatchloadid IS NOT DISTINCT FROM t.dispatchloadid AND x.dispatchorderno IS NOT DISTINCT FROM t.dispatchorderno)
+    ORDER BY o.salesorderid, t.invoicelinetypeid, t.dispatchloadid;
+$$;
+
+-- A Transport Cost Plus Basis line's cost: an inbound line's (54) consignment order's transport cost, an outbound line's (55)
+-- dispatch load orders' on its load (the dispatch order's when it names one).
+CREATE FUNCTION dbo.ClientInvoiceLine_TransportCost(InvoiceLineTypeID integer, SalesOrderID integer, DispatchLoadNo integer,
+        DispatchOrderNo integer)
+RETURNS numeric LANGUAGE sql STABLE AS $$
+    SELECT CASE WHEN $1 = 54 THEN (SELECT x.transportcost FROM dbo.salesorder x WHERE x.salesorderid = $2)
+                WHEN $1 = 55 THEN (SELECT sum(x.transportcost) FROM dbo.dispatchloadorder x JOIN dbo.dispatchload d ON d.dispatchloadid = x.dispatchloadid
+                                   JOIN dbo.dispatchorder o ON o.dispatchorderid = x.dispatchorderid
+                                   WHERE d.dispatchloadno = $3 AND ($4 IS NULL OR o.dispatchorderno = $4)) END
 $$;
 
 -- Prices the lines not on an approved statement: of the invoice given, else every such line.
@@ -45,7 +93,7 @@ BEGIN
         PERFORM dbo.ClientInvoiceLine_AddAssetActivity(NULL);
     END IF;
     UPDATE dbo.clientinvoiceline t SET clientpriceid = p.clientpriceid, clientprice = p.clientprice,
-        clientpriceref = p.clientpriceref, markuppercent = p.markuppercent,
+        clientpriceref = p.clientpriceref, markuppercent = p.markuppercent, itemcost = k.itemcost,
         hasclientprice = p.clientprice IS NOT NULL, hasnoclientprice = p.clientprice IS NULL,
         linepriceexcvat = p.clientprice * coalesce(t.itemqty, 1), totalpriceexcvat = p.clientprice * coalesce(t.itemqty, 1),
         totalpricevat = round(p.clientprice * coalesce(t.itemqty, 1) * dbo.VatRate_Current() / 100, 2),
@@ -54,8 +102,11 @@ BEGIN
         clientinvoicelinestatusname = CASE WHEN p.clientprice IS NULL THEN 'Missing Prices'
                                            WHEN t.clientinvoiceid IS NULL THEN 'Statement Required' ELSE 'On Statement' END
     FROM dbo.clientinvoiceline l
+    CROSS JOIN LATERAL (SELECT CASE WHEN l.invoicelinetypeid IN (54, 55)
+        THEN dbo.ClientInvoiceLine_TransportCost(l.invoicelinetypeid, l.salesorderid, l.dispatchloadno, l.dispatchorderno) ELSE l.itemcost END AS itemcost) k
     LEFT JOIN LATERAL (
-        SELECT cp.clientpriceid, cp.clientpriceref, i.clientprice, i.markuppercent
+        SELECT cp.clientpriceid, cp.clientpriceref, i.markuppercent, -- a cost plus line's price is its cost with the markup added
+               CASE WHEN l.invoicelinetypeid IN (54, 55) THEN round(k.itemcost * (1 + i.markuppercent / 100), 2) ELSE i.clientprice END AS clientprice
         FROM dbo.clientprice cp JOIN dbo.clientpriceitem i ON i.clientpriceid = cp.clientpriceid
         WHERE cp.clientid = l.clientid AND cp.invoicelinetypeid = l.invoicelinetypeid
           AND (cp.assettypeid IS NULL OR cp.assettypeid = l.assettypeid)

@@ -434,7 +434,7 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_palletstorage_row" LANGUAGE sql STAB
     ORDER BY t."clientinvoicelineid"
 $$;
 
--- Silos/ClientInvoiceLine_AssetActivity (a statement's activity CSV)
+-- Silos/ClientInvoiceLine_AssetActivity (a statement's activity CSV): its asset activity lines (check-in and service steps).
 CREATE TYPE dbo."usp_getclientinvoiceline_assetactivity_row" AS ("assetmodelname" text, "assetserialno" text, "assettypename" text, "clientinvoiceid" integer, "dispatchorderno" integer, "failurecategoryname" text, "hazardgroupname" text, "invoicelinetypename" text, "itemqty" integer, "linepriceexcvat" numeric, "processeddate" date, "salesorderno" integer, "servicecontractname" text, "serviceitemfullname" text, "smartmetergroupname" text, "clientprice" numeric, "certificatenotext" text);
 CREATE FUNCTION dbo."usp_getclientinvoiceline_assetactivity"("clientinvoiceid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getclientinvoiceline_assetactivity_row" LANGUAGE sql STABLE AS $$
@@ -447,6 +447,7 @@ RETURNS SETOF dbo."usp_getclientinvoiceline_assetactivity_row" LANGUAGE sql STAB
            (SELECT x.smartmetergroupname FROM dbo.smartmetergroup x WHERE x.smartmetergroupid = e.smartmetergroupid), t.clientprice,
            e.certificatenotext
     FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($1) e ON e.clientinvoicelineid = t.clientinvoicelineid
+    WHERE t.isassetactivity -- its asset activity lines (as usp_GetClientInvoice_List's HasAssetActivity)
     ORDER BY t.clientinvoicelineid
 $$;
 
@@ -471,10 +472,7 @@ CREATE FUNCTION dbo."usp_getclientinvoiceline_costplustransport"("clientinvoicei
 RETURNS SETOF dbo."usp_getclientinvoiceline_costplustransport_row" LANGUAGE sql STABLE AS $$
     SELECT t.clientinvoiceid, e.dispatchloadno, e.dispatchorderno,
            (SELECT x.invoicelinetypename FROM dbo.invoicelinetype x WHERE x.invoicelinetypeid = t.invoicelinetypeid),
-           coalesce(t.itemcost, CASE WHEN t.invoicelinetypeid = 54 THEN (SELECT x.transportcost FROM dbo.salesorder x WHERE x.salesorderid = t.salesorderid)
-                                     ELSE (SELECT sum(x.transportcost) FROM dbo.dispatchloadorder x JOIN dbo.dispatchload d ON d.dispatchloadid = x.dispatchloadid
-                                           JOIN dbo.dispatchorder o ON o.dispatchorderid = x.dispatchorderid
-                                           WHERE d.dispatchloadno = e.dispatchloadno AND (e.dispatchorderno IS NULL OR o.dispatchorderno = e.dispatchorderno)) END),
+           coalesce(t.itemcost, dbo.ClientInvoiceLine_TransportCost(t.invoicelinetypeid, t.salesorderid, e.dispatchloadno, e.dispatchorderno)), -- 260
            t.itemqty, t.linepriceexcvat, t.processeddate, t.salesorderno
     FROM dbo.clientinvoiceline t JOIN dbo.ClientInvoiceLine_Detail($1) e ON e.clientinvoicelineid = t.clientinvoicelineid
     WHERE t.invoicelinetypeid IN (54, 55)
