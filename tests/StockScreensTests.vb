@@ -333,7 +333,7 @@ Public Class StockScreensTests
     Assert.Equal("H" & (firstUnit + 1), own(1).Field(Of String)(Silos.StockLocationMovement_ItemStockLocationList.Fields.TOHANDLINGUNITSTOCKLOCATIONNAME))
     Dim counted = dal.StockLocationMovement_StocktakeList.Get(stocktake, stocktakePlace).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal(1, dal.StockTake.Get(stocktake).Data.Rows(0).Field(Of Integer?)(Silos.StockTake.Fields.STOCKLOCATIONMOVEMENTCOUNT))
-    Assert.Equal({"C" & cage, "Unexpected"}, {counted.Field(Of String)(Silos.StockLocationMovement_StocktakeList.Fields.ITEMSTOCKLOCATIONNAME), counted.Field(Of String)(Silos.StockLocationMovement_StocktakeList.Fields.STOCKTAKEITEMSTATUSNAME)})
+    Assert.Equal({"C" & cage, "Expected In Different HU"}, {counted.Field(Of String)(Silos.StockLocationMovement_StocktakeList.Fields.ITEMSTOCKLOCATIONNAME), counted.Field(Of String)(Silos.StockLocationMovement_StocktakeList.Fields.STOCKTAKEITEMSTATUSNAME)})
   End Sub
 
   ''' <summary>

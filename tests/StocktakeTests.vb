@@ -120,14 +120,38 @@ Public Class StocktakeTests
     Next
   End Sub
 
-  ''' <summary>A stocktake by warehouse stock location is offered its location's places (its Warehouse Stock Locations grid's choices).</summary>
+  ''' <summary>A stocktake by warehouse stock location is offered its location's places (its Warehouse Stock Locations grid's choices);
+  ''' Add Stock Item shows a known item's status before Save, and a cage scanned in its handling unit (the unit scanned first,
+  ''' so it is the parent) is Expected, as the completion counts it.</summary>
   <Fact>
   Public Sub StockLocationStocktakeIsOfferedTheLocationsPlaces()
     Dim rack = "RACK-" & Guid.NewGuid().ToString("N").Substring(0, 6)
-    RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, 1, @p0, true)", rack)
+    Dim place = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, 1, @p0, true) RETURNING StockLocationID", rack))
     _dal.ExpireAllCache()
     Dim places = _dal.StockLocation_StockLocationList.Get(False, 1, Nothing, True, Nothing, Nothing).Data
     Assert.Contains(rack, places.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StockLocation_StockLocationList.Fields.STOCKLOCATIONNAME)))
+
+    Dim unit = "H" & _dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, True, 1, place).ReturnValue
+    Dim cage = "C" & _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1, ParentStockLocationName:=unit).ReturnValue
+    Dim stocktake = CInt(_dal.StockTake.Save(1, Nothing, 1, Nothing).ReturnValue)
+    Dim line = CInt(_dal.StocktakeStockLocation_StockLocation.Save(place, stocktake, Nothing).ReturnValue)
+    Dim add = OpenDialog(Of StocktakeItem.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(StocktakeItem.Editor.Configuration), New StocktakeItem.Editor.SpawnParameters With {.StocktakeID = stocktake, .StocktakeStockLocationID = line}))
+    For Each item In {unit, cage} ' typed and the box left: its look-up, then Save
+      Assert.Equal("Expected", Ui.OnUI(_form, Function()
+                                                Dim box = add.StockLocationNameTextBox.Controls(0)
+                                                box.Focus()
+                                                box.Text = item
+                                                GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+                                                Return CStr(add.StocktakeItemStatusNameTextBox.Value)
+                                              End Function))
+      Assert.Null(Press(add.MainSaveButton))
+    Next
+    Assert.Equal(unit, add.ParentHandlingUnitStockLocationNameTextBox.Value)
+    CloseDialog()
+    _dal.ExpireAllCache()
+    Dim counts = _dal.StocktakeStockLocation_StocktakeItemCount.Get(line).Data.Rows(0)
+    Assert.Equal({1, 1, 0}, {Silos.StocktakeStockLocation_StocktakeItemCount.Fields.EXPECTEDHANDLINGUNITCOUNT, Silos.StocktakeStockLocation_StocktakeItemCount.Fields.EXPECTEDSTOCKCAGECOUNT,
+                             Silos.StocktakeStockLocation_StocktakeItemCount.Fields.UNEXPECTEDSTOCKCAGECOUNT}.Select(Function(f) counts.Field(Of Integer)(f)))
   End Sub
 
   ''' <summary>Stocktakes' filters: the ref typed, the stocktake dates and the status each narrow the list.</summary>

@@ -671,19 +671,40 @@ RETURNS SETOF dbo."usp_getstocklocation_stockcagesimplelist_row" LANGUAGE sql ST
     ORDER BY t."stocklocationid", h.id
 $$;
 
+-- A stock item scanned in a place of a stock location stocktake, found in the handling unit named (a unit in none): Expected
+-- where it stands (in the place, or in its own unit standing there), Expected In Different HU where it stands there but was
+-- found in another unit or none, Expected In Unexpected HU in its own unit standing elsewhere, else Unexpected. The save
+-- (usp_SaveStocktakeItem, 243) and Add Stock Item's lookup below give it.
+CREATE FUNCTION dbo.stocktakeitem_statusid(stocklocationid integer, stocktakestocklocationid integer, parenthandlingunitname text)
+RETURNS integer LANGUAGE sql STABLE AS $$
+    SELECT CASE WHEN s.parentstocklocationid = f.id THEN CASE WHEN f.id = l.stocklocationid OR h.parentstocklocationid = l.stocklocationid THEN 1 ELSE 9 END
+                WHEN s.parentstocklocationid = l.stocklocationid OR p.parentstocklocationid = l.stocklocationid THEN 7 ELSE 2 END
+    FROM dbo.stocklocation s
+    JOIN dbo.stocktakestocklocation l ON l.stocktakestocklocationid = $2
+    LEFT JOIN dbo.stocklocation p ON p.stocklocationid = s.parentstocklocationid AND p.stocklocationtypeid = 7
+    LEFT JOIN dbo.stocklocation h ON h.stocklocationtypeid = 7 AND upper(h.stocklocationname) = upper(btrim($3))
+    CROSS JOIN LATERAL (SELECT CASE WHEN s.stocklocationtypeid = 7 OR nullif(btrim($3), '') IS NULL THEN l.stocklocationid ELSE h.stocklocationid END AS id) f
+    WHERE s.stocklocationid = $1
+$$;
+
 -- (was generated) Silos/StockLocation_StockTakeSearch
+-- Add Stock Item's lookup: the stock item of that name with the status its save would give in the stocktake place, in the
+-- handling unit given, or Duplicate when scanned there already.
 CREATE TYPE dbo."usp_getstocklocation_stocktakesearch_row" AS ("parenthandlingunitstocklocationname" text, "stocklocationname" text, "stocktakeitemstatusid" integer, "stocktakeitemstatusname" text, "stocktakestocklocationid" integer, "ishandlingunit" boolean, "trafficlightid" integer);
 CREATE FUNCTION dbo."usp_getstocklocation_stocktakesearch"("parenthandlingunitstocklocationname" text DEFAULT NULL, "stocklocationname" text DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocklocation_stocktakesearch_row" LANGUAGE sql STABLE AS $$
-    SELECT t."parenthandlingunitstocklocationname",
+    SELECT $1,
            t."stocklocationname",
-           t."stocktakeitemstatusid",
-           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = t."stocktakeitemstatusid"),
-           t."stocktakestocklocationid",
+           v.id,
+           (SELECT x."stocktakeitemstatusname" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = v.id),
+           $3,
            t."ishandlingunit",
-           t."trafficlightid"
+           (SELECT x."trafficlightid" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = v.id)
     FROM dbo."stocklocation" t
-    WHERE ($2 IS NULL OR upper(t."stocklocationname") = upper(btrim($2)))
+    CROSS JOIN LATERAL (SELECT coalesce((SELECT 5 FROM dbo.stocktakeitem i WHERE i.stocktakestocklocationid = $3 AND i.stocktakeitemstatusid <> 6
+                                           AND upper(i.stocklocationname) = upper(t.stocklocationname) LIMIT 1),
+                                        dbo.stocktakeitem_statusid(t.stocklocationid, $3, $1)) AS id) v
+    WHERE ($2 IS NULL OR upper(t."stocklocationname") = upper(btrim($2))) AND t."stocklocationtypeid" IN (2, 3, 7, 8)
     ORDER BY t."stocklocationid"
 $$;
 

@@ -2,8 +2,9 @@
 -- a stocktake is opened for a warehouse; stock cages are put on it (their assets in stock are Pending); each
 -- asset scanned in a cage is Expected (it stood there) or Unexpected; completing a cage makes the assets
 -- still pending Missing; the stocktake completes when all its cages are complete. Stocktake status 1 Open,
--- 2 Complete, 3 Cancelled; item status 1 Expected, 2 Unexpected, 3 Missing, 6 Pending. Messages starting
--- with '*' are shown to the user. 210_functions_silos.sql leaves these procedures to this file.
+-- 2 Complete, 3 Cancelled; item status 1 Expected, 2 Unexpected, 3 Missing, 6 Pending (a place's items also 7 Expected
+-- In Different HU, 9 Expected In Unexpected HU). Messages starting with '*' are shown to the user.
+-- 210_functions_silos.sql leaves these procedures to this file.
 
 -- "n of m" and its percentage of a stocktake's counts (its texts and percentages).
 CREATE FUNCTION dbo.stocktake_oftext(n bigint, m bigint) RETURNS text LANGUAGE sql IMMUTABLE AS $$
@@ -153,8 +154,9 @@ BEGIN
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
 END $$;
 
--- A stock item (cage, handling unit, pallet) scanned in a warehouse place of the stocktake: Expected if it
--- stands there, else Unexpected.
+-- A stock item (cage, handling unit, pallet) scanned in a warehouse place of the stocktake, in the handling unit given:
+-- Expected if it stands there (a cage in its own unit standing there), else Expected In Different HU, Expected In
+-- Unexpected HU or Unexpected, as dbo.stocktakeitem_statusid (240) gives it.
 CREATE FUNCTION dbo.usp_SaveStocktakeItem(stocklocationname text DEFAULT NULL, INOUT stocktakeitemid integer DEFAULT NULL,
         stocktakestocklocationid integer DEFAULT NULL, parenthandlingunitstocklocationname text DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -179,7 +181,7 @@ BEGIN
         RETURNING i.stocktakeitemid INTO usp_SaveStocktakeItem.stocktakeitemid;
     END IF;
     UPDATE dbo.stocktakeitem i SET stocklocationname = s.stocklocationname, parenthandlingunitstocklocationname = $4,
-        stocktakeitemstatusid = CASE WHEN s.parentstocklocationid = l.stocklocationid THEN 1 ELSE 2 END,
+        stocktakeitemstatusid = dbo.stocktakeitem_statusid(s.stocklocationid, $3, $4),
         stocklocationtypename = (SELECT t.stocklocationtypename FROM dbo.stocklocationtype t WHERE t.stocklocationtypeid = s.stocklocationtypeid),
         isstockcage = s.stocklocationtypeid = 3, ishandlingunit = s.stocklocationtypeid = 7, isdispatchpallet = s.stocklocationtypeid = 8,
         isnotdeliverypallet = s.stocklocationtypeid <> 2, stockcagestocklocationid = CASE WHEN s.stocklocationtypeid = 3 THEN s.stocklocationid END,
@@ -217,13 +219,14 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     UPDATE dbo.stocktakestocklocation x SET
         expectedcount = c.expected, unexpectedcount = c.unexpected, missingcount = c.missing, pendingcount = c.pending,
-        originalcount = c.expected + c.missing + c.pending, haspending = c.pending > 0,
+        originalcount = c.expected + c.missing + c.pending + c.different, haspending = c.pending > 0,
         stocktakestatusname = CASE WHEN x.iscomplete THEN 'Complete' ELSE 'Open' END
     FROM (SELECT l.stocktakestocklocationid AS id,
                  count(*) FILTER (WHERE s.stocktakeitemstatusid = 1)::int AS expected,
                  count(*) FILTER (WHERE s.stocktakeitemstatusid = 2)::int AS unexpected,
                  count(*) FILTER (WHERE s.stocktakeitemstatusid = 3)::int AS missing,
-                 count(*) FILTER (WHERE s.stocktakeitemstatusid = 6)::int AS pending
+                 count(*) FILTER (WHERE s.stocktakeitemstatusid = 6)::int AS pending,
+                 count(*) FILTER (WHERE s.stocktakeitemstatusid = 7)::int AS different -- expected there, in another unit
           FROM dbo.stocktakestocklocation l
           LEFT JOIN (SELECT a.stocktakestocklocationid, a.stocktakeitemstatusid FROM dbo.stocktakeasset a
                      UNION ALL SELECT i.stocktakestocklocationid, i.stocktakeitemstatusid FROM dbo.stocktakeitem i) s
