@@ -348,16 +348,17 @@ Public Class DispatchTests
     Dim listedLoad = loadsListed(3).Single()
     Assert.Equal((1, clientName, "9 Quay Street, Hull, HU2 2BB"), (listedLoad.Field(Of Integer)("DispatchPalletCount"), listedLoad.Field(Of String)("DispatchToClientNameText"), listedLoad.Field(Of String)("DispatchToShortAddress")))
     Assert.Equal("Dispatched", dal.StockLocation_DispatchPallet.Get(palletId).Data.Rows(0).Field(Of String)("StockLocationStatusName"))
-    ' The pallet's, the load's and the order's asset tabs each list the asset, with its layer, order number and approver.
+    ' The pallet's, the load's and the order's asset tabs each list the asset, with its layer, order number, approver and
+    ' owner (the line's composite owner: check-in leaves its own empty).
     Dim onPallet = dal.Asset_DispatchPalletList.Get(Nothing, palletId).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal((serial, "1"), (onPallet.Field(Of String)("AssetSerialNo"), onPallet.Field(Of String)("DispatchLayerStockLocationNo")))
     Assert.Empty(dal.Asset_DispatchPalletList.Get(Nothing, palletId + 1000).Data.Rows)
     Dim onLoad = dal.SalesOrderLine_ByDispatchLoadID.Get(DispatchLoadID:=loadId).Data.Rows.Cast(Of DataRow)().Single()
-    Assert.Equal(CInt(Scalar(_db, "SELECT DispatchOrderNo FROM dbo.DispatchOrder WHERE DispatchOrderID = @p0", dispatchOrderId)), onLoad.Field(Of Integer?)("DispatchOrderNo"))
+    Assert.Equal((CInt(Scalar(_db, "SELECT DispatchOrderNo FROM dbo.DispatchOrder WHERE DispatchOrderID = @p0", dispatchOrderId)), clientName), (onLoad.Field(Of Integer?)("DispatchOrderNo"), onLoad.Field(Of String)("OwnerClientName")))
     Assert.Empty(dal.SalesOrderLine_ByDispatchLoadID.Get(DispatchLoadID:=loadId, DispatchToClientID:=-1).Data.Rows)
     Assert.Empty(dal.SalesOrderLine_ByDispatchOrderID.Get(DispatchOrderID:=dispatchOrderId, DispatchApprovedStatusID:=1).Data.Rows)
     Dim dispatched = dal.SalesOrderLine_ByDispatchOrderID.Get(DispatchOrderID:=dispatchOrderId, DispatchApprovedStatusID:=4).Data.Rows.Cast(Of DataRow)().Single()
-    Assert.Equal(Scalar(_db, "SELECT UserInitials FROM dbo.DBUser WHERE DBUserID = (SELECT DispatchApprovedByUID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0)", lineId), dispatched.Field(Of String)("DispatchApprovedUserInitials"))
+    Assert.Equal((Scalar(_db, "SELECT UserInitials FROM dbo.DBUser WHERE DBUserID = (SELECT DispatchApprovedByUID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0)", lineId), clientName), (dispatched.Field(Of String)("DispatchApprovedUserInitials"), dispatched.Field(Of String)("OwnerClientName")))
 
     Assert.True(dal.StockLocation_CloseDispatchPallet.Execute(False, otherPallet).Success)
     Dim secondLoadId = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDF", Nothing, False).ReturnValue)

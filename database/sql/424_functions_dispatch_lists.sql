@@ -233,7 +233,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_bydispatchorderid_row" LANGUAGE sql STA
     SELECT t.assettypeid, coalesce(t.assettypename, (SELECT x.assettypename FROM dbo.assettype x WHERE x.assettypeid = t.assettypeid)),
            t.salesorderlineid, t.dispatchorderid, t.assetid, t.salesorderid, t.assetserialno, t.trafficlightid,
            coalesce(t.assetmodelname, (SELECT x.assetmodelname FROM dbo.assetmodel x WHERE x.assetmodelid = t.assetmodelid)),
-           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid), t.dispatchedtext,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = dbo.SalesOrderLine_OwnerClientID(t)), t.dispatchedtext,
            (SELECT x.dispatchapprovedstatusname FROM dbo.dispatchapprovedstatus x WHERE x.dispatchapprovedstatusid = t.dispatchapprovedstatusid),
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid),
            (SELECT x.modelgroupname FROM dbo.modelgroup x WHERE x.modelgroupid = t.modelgroupid),
@@ -263,7 +263,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_bydispatchloadid_row" LANGUAGE sql STAB
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.consignmentclientid), t.dispatchorderid,
            (SELECT x.locationname FROM dbo.location x WHERE x.locationid = dbo.SalesOrderLine_LocationID(t)),
            (SELECT x.modelgroupname FROM dbo.modelgroup x WHERE x.modelgroupid = t.modelgroupid),
-           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = t.ownerclientid), t.salesorderlineid, t.trafficlightid, t.dispatchloadid,
+           (SELECT x.clientname FROM dbo.client x WHERE x.clientid = dbo.SalesOrderLine_OwnerClientID(t)), t.salesorderlineid, t.trafficlightid, t.dispatchloadid,
            (SELECT x.clientname FROM dbo.client x WHERE x.clientid = o.dispatchtoclientid), o.dispatchtoclientid,
            coalesce((SELECT max(s.parentstocklocationname) FROM dbo.stocklocation s WHERE s.stocklocationtypeid = 8
                      AND upper(dbo.DispatchPallet_Name(s)) = upper(t.dispatchpalletstocklocationname)), dbo.SalesOrderLine_PlaceName(t)),
