@@ -369,14 +369,19 @@ Public Class DispatchTests
 
   ''' <summary>
   ''' Pick Whole Stock Cage puts the cage's assets on the pallet's first layer, so Dispatch Pallet Details counts them there;
-  ''' a pallet that does not exist is refused and leaves them to pick.
+  ''' a pallet that does not exist is refused and leaves them to pick. Stock Cages for Picking names the handling unit the
+  ''' cage stands in and the place the unit stands in, and finds the cage by either.
   ''' </summary>
   <Fact>
   Public Sub WholeStockCagePickedOntoAPalletIsCountedOnItsLayer()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Dispatch cage " & Guid.NewGuid().ToString("N").Substring(0, 6))
-    Dim cage = NewCage(_db)
+    Dim place = "DWB-" & order.SalesOrderID
+    Dim placeId = CInt(Scalar(_db, "SELECT dbo.usp_SaveStockLocation_StockLocation(true, NULL, NULL, @p0)", place))
+    Dim unit = "H" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_BatchAddHandlingUnit(handlingunitcount => 1, parentstocklocationid => @p0)", placeId))
+    Dim cage = "C" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_AddStockCage(layercount => 1, parentstocklocationname => @p0)", unit))
     CheckIn(dal, order.SalesOrderID, cage, "DWC-1-" & order.SalesOrderID, "DWC-2-" & order.SalesOrderID)
+    Assert.True(dal.SalesOrder_CalcTotals.Execute(order.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
     Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
     For Each lineId In {"DWC-1-", "DWC-2-"}.Select(Function(s) CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", s & order.SalesOrderID)))
       Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
@@ -386,6 +391,10 @@ Public Class DispatchTests
     Dim underCage = dal.DispatchOrderStockLocation_List.Get(StockCageStockLocationName:=cage).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal((dispatchOrderId, 2, CInt(cage.Substring(1))), (underCage.Field(Of Integer)("DispatchOrderID"), underCage.Field(Of Integer)("DispatchOrderAssetCount"), underCage.Field(Of Integer)("StockLocationID")))
     Assert.Empty(dal.DispatchOrderStockLocation_List.Get(DispatchOrderPriorityID:=3, StockCageStockLocationName:=cage).Data.Rows)
+    For Each found In {dal.DispatchOrderStockLocation_StockCageFullList.Get(HandlingUnitStockLocationName:=unit), dal.DispatchOrderStockLocation_StockCageFullList.Get(StockLocationStockLocationID:=placeId)}
+      Dim listed = found.Data.Rows.Cast(Of DataRow)().Single()
+      Assert.Equal((cage, unit, place), (listed.Field(Of String)("StockCageStockLocationName"), listed.Field(Of String)("HandlingUnitStockLocationName"), listed.Field(Of String)("StockLocationStockLocationName")))
+    Next
     Dim palletId = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 2, Nothing, Nothing).ReturnValue)
 
     Assert.Contains("Dispatch Pallet 'P0' does not exist", dal.SalesOrderLine_DispatchPalletStockLocationID.Execute(dispatchOrderId, "P0", Nothing, CInt(cage.Substring(1))).ErrorMessage)

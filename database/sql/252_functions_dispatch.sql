@@ -236,7 +236,8 @@ RETURNS integer LANGUAGE sql STABLE AS $$
                     (SELECT max(l.stockcagestocklocationid) FROM dbo.salesorderline l WHERE upper(dbo.SalesOrderLine_StockCageName(l)) = upper($1)))
 $$;
 
--- A line's location and warehouse place: its own, else its stock cage's (the cage's location and parent place).
+-- A line's location and warehouse place: its own, else its stock cage's (the cage's location and parent place, the
+-- place its handling unit stands in when the parent is a handling unit; the unit is the line's HandlingUnitName, 251).
 CREATE FUNCTION dbo.SalesOrderLine_LocationID(l dbo.salesorderline)
 RETURNS integer LANGUAGE sql STABLE AS $$
     SELECT coalesce(l.locationid, (SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = l.stockcagestocklocationid))
@@ -244,8 +245,9 @@ $$;
 
 CREATE FUNCTION dbo.SalesOrderLine_PlaceName(l dbo.salesorderline)
 RETURNS text LANGUAGE sql STABLE AS $$
-    SELECT coalesce(l.stocklocationstocklocationname, (SELECT p.stocklocationname FROM dbo.stocklocation c
-                    JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid WHERE c.stocklocationid = l.stockcagestocklocationid))
+    SELECT coalesce(l.stocklocationstocklocationname, (SELECT CASE WHEN p.stocklocationtypeid = 7 THEN g.stocklocationname ELSE p.stocklocationname END
+                    FROM dbo.stocklocation c JOIN dbo.stocklocation p ON p.stocklocationid = c.parentstocklocationid
+                    LEFT JOIN dbo.stocklocation g ON g.stocklocationid = p.parentstocklocationid WHERE c.stocklocationid = l.stockcagestocklocationid))
 $$;
 
 CREATE TYPE dbo."usp_getdispatchorder_stockcagevalidate_row" AS ("isactive" boolean, "iswholestockcage" boolean, "dispatchorderid" integer, "hasdispatchorderstocklocation" boolean, "stockcagestocklocationid" integer, "stockcagestocklocationname" text, "locationid" integer, "locationname" text, "pickedmovementcount" integer, "totalassetcount" integer, "isempty" boolean);
@@ -269,7 +271,7 @@ RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagelist_row" LANGUAGE
            c.mine = c.total, c.locationid, (SELECT x.locationname FROM dbo.location x WHERE x.locationid = c.locationid),
            c.total - c.mine - c.another, c.picked, c.layers, dbo.StockCage_ID(c.cage), c.cage, c.sl, c.total,
            CASE WHEN c.mine = 0 THEN 1 ELSE 2 END
-    FROM (SELECT dbo.SalesOrderLine_StockCageName(l) AS cage, max(dbo.SalesOrderLine_LocationID(l)) AS locationid, max(l.handlingunitstocklocationname) AS hu,
+    FROM (SELECT dbo.SalesOrderLine_StockCageName(l) AS cage, max(dbo.SalesOrderLine_LocationID(l)) AS locationid, max(dbo.SalesOrderLine_HandlingUnitName(l)) AS hu,
                  max(dbo.SalesOrderLine_PlaceName(l)) AS sl, count(DISTINCT l.stocklayerstocklocationname)::int AS layers,
                  count(*) FILTER (WHERE coalesce(l.dispatchapprovedstatusid, 0) < 2)::int AS total,
                  count(*) FILTER (WHERE l.dispatchorderid = $1 AND l.dispatchapprovedstatusid = 1)::int AS mine,
@@ -290,7 +292,7 @@ CREATE FUNCTION dbo.usp_GetDispatchOrderStockLocation_StockCageFullList(Handling
         LocationID integer DEFAULT NULL, StockCageStockLocationName text DEFAULT NULL,
         DispatchOrderPriorityID integer DEFAULT NULL, StockLocationStockLocationID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" LANGUAGE sql STABLE AS $$
-    SELECT min(o.availabletoprocessdatetime)::date, max(l.handlingunitstocklocationname), max(dbo.SalesOrderLine_LocationID(l)),
+    SELECT min(o.availabletoprocessdatetime)::date, max(dbo.SalesOrderLine_HandlingUnitName(l)), max(dbo.SalesOrderLine_LocationID(l)),
            (SELECT x.locationname FROM dbo.location x WHERE x.locationid = max(dbo.SalesOrderLine_LocationID(l))),
            (SELECT x.priorityname FROM dbo.dispatchorderpriority x WHERE x.dispatchorderpriorityid = min(o.dispatchorderpriorityid)),
            dbo.StockCage_ID(dbo.SalesOrderLine_StockCageName(l)), dbo.SalesOrderLine_StockCageName(l),
@@ -299,7 +301,7 @@ RETURNS SETOF dbo."usp_getdispatchorderstocklocation_stockcagefulllist_row" LANG
            (SELECT min(s.stocklocationid) FROM dbo.stocklocation s WHERE s.stocklocationname = max(dbo.SalesOrderLine_PlaceName(l)))
     FROM dbo.salesorderline l JOIN dbo.dispatchorder o ON o.dispatchorderid = l.dispatchorderid
     WHERE l.dispatchapprovedstatusid = 1 AND o.isavailabletoprocess AND dbo.SalesOrderLine_IsInStock(l)
-      AND ($1 IS NULL OR upper(l.handlingunitstocklocationname) = upper($1))
+      AND ($1 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(l)) = upper($1))
       AND ($2 IS NULL OR dbo.SalesOrderLine_LocationID(l) = $2)
       AND ($3 IS NULL OR upper(dbo.SalesOrderLine_StockCageName(l)) = upper($3))
       AND ($4 IS NULL OR o.dispatchorderpriorityid = $4)
