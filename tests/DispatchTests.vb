@@ -348,16 +348,17 @@ Public Class DispatchTests
     Dim listedLoad = loadsListed(3).Single()
     Assert.Equal((1, clientName, "9 Quay Street, Hull, HU2 2BB"), (listedLoad.Field(Of Integer)("DispatchPalletCount"), listedLoad.Field(Of String)("DispatchToClientNameText"), listedLoad.Field(Of String)("DispatchToShortAddress")))
     Assert.Equal("Dispatched", dal.StockLocation_DispatchPallet.Get(palletId).Data.Rows(0).Field(Of String)("StockLocationStatusName"))
-    ' The pallet's, the load's and the order's asset tabs each list the asset, with its layer, order number and approver.
+    ' The pallet's, the load's and the order's asset tabs each list the asset, with its layer, order number, approver and
+    ' owner (the line's composite owner: check-in leaves its own empty).
     Dim onPallet = dal.Asset_DispatchPalletList.Get(Nothing, palletId).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal((serial, "1"), (onPallet.Field(Of String)("AssetSerialNo"), onPallet.Field(Of String)("DispatchLayerStockLocationNo")))
     Assert.Empty(dal.Asset_DispatchPalletList.Get(Nothing, palletId + 1000).Data.Rows)
     Dim onLoad = dal.SalesOrderLine_ByDispatchLoadID.Get(DispatchLoadID:=loadId).Data.Rows.Cast(Of DataRow)().Single()
-    Assert.Equal(CInt(Scalar(_db, "SELECT DispatchOrderNo FROM dbo.DispatchOrder WHERE DispatchOrderID = @p0", dispatchOrderId)), onLoad.Field(Of Integer?)("DispatchOrderNo"))
+    Assert.Equal((CInt(Scalar(_db, "SELECT DispatchOrderNo FROM dbo.DispatchOrder WHERE DispatchOrderID = @p0", dispatchOrderId)), clientName), (onLoad.Field(Of Integer?)("DispatchOrderNo"), onLoad.Field(Of String)("OwnerClientName")))
     Assert.Empty(dal.SalesOrderLine_ByDispatchLoadID.Get(DispatchLoadID:=loadId, DispatchToClientID:=-1).Data.Rows)
     Assert.Empty(dal.SalesOrderLine_ByDispatchOrderID.Get(DispatchOrderID:=dispatchOrderId, DispatchApprovedStatusID:=1).Data.Rows)
     Dim dispatched = dal.SalesOrderLine_ByDispatchOrderID.Get(DispatchOrderID:=dispatchOrderId, DispatchApprovedStatusID:=4).Data.Rows.Cast(Of DataRow)().Single()
-    Assert.Equal(Scalar(_db, "SELECT UserInitials FROM dbo.DBUser WHERE DBUserID = (SELECT DispatchApprovedByUID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0)", lineId), dispatched.Field(Of String)("DispatchApprovedUserInitials"))
+    Assert.Equal((Scalar(_db, "SELECT UserInitials FROM dbo.DBUser WHERE DBUserID = (SELECT DispatchApprovedByUID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0)", lineId), clientName), (dispatched.Field(Of String)("DispatchApprovedUserInitials"), dispatched.Field(Of String)("OwnerClientName")))
 
     Assert.True(dal.StockLocation_CloseDispatchPallet.Execute(False, otherPallet).Success)
     Dim secondLoadId = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDF", Nothing, False).ReturnValue)
@@ -368,14 +369,19 @@ Public Class DispatchTests
 
   ''' <summary>
   ''' Pick Whole Stock Cage puts the cage's assets on the pallet's first layer, so Dispatch Pallet Details counts them there;
-  ''' a pallet that does not exist is refused and leaves them to pick.
+  ''' a pallet that does not exist is refused and leaves them to pick. Stock Cages for Picking names the handling unit the
+  ''' cage stands in and the place the unit stands in, and finds the cage by either.
   ''' </summary>
   <Fact>
   Public Sub WholeStockCagePickedOntoAPalletIsCountedOnItsLayer()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Dispatch cage " & Guid.NewGuid().ToString("N").Substring(0, 6))
-    Dim cage = NewCage(_db)
+    Dim place = "DWB-" & order.SalesOrderID
+    Dim placeId = CInt(Scalar(_db, "SELECT dbo.usp_SaveStockLocation_StockLocation(true, NULL, NULL, @p0)", place))
+    Dim unit = "H" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_BatchAddHandlingUnit(handlingunitcount => 1, parentstocklocationid => @p0)", placeId))
+    Dim cage = "C" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_AddStockCage(layercount => 1, parentstocklocationname => @p0)", unit))
     CheckIn(dal, order.SalesOrderID, cage, "DWC-1-" & order.SalesOrderID, "DWC-2-" & order.SalesOrderID)
+    Assert.True(dal.SalesOrder_CalcTotals.Execute(order.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
     Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
     For Each lineId In {"DWC-1-", "DWC-2-"}.Select(Function(s) CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", s & order.SalesOrderID)))
       Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
@@ -385,6 +391,10 @@ Public Class DispatchTests
     Dim underCage = dal.DispatchOrderStockLocation_List.Get(StockCageStockLocationName:=cage).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Equal((dispatchOrderId, 2, CInt(cage.Substring(1))), (underCage.Field(Of Integer)("DispatchOrderID"), underCage.Field(Of Integer)("DispatchOrderAssetCount"), underCage.Field(Of Integer)("StockLocationID")))
     Assert.Empty(dal.DispatchOrderStockLocation_List.Get(DispatchOrderPriorityID:=3, StockCageStockLocationName:=cage).Data.Rows)
+    For Each found In {dal.DispatchOrderStockLocation_StockCageFullList.Get(HandlingUnitStockLocationName:=unit), dal.DispatchOrderStockLocation_StockCageFullList.Get(StockLocationStockLocationID:=placeId)}
+      Dim listed = found.Data.Rows.Cast(Of DataRow)().Single()
+      Assert.Equal((cage, unit, place), (listed.Field(Of String)("StockCageStockLocationName"), listed.Field(Of String)("HandlingUnitStockLocationName"), listed.Field(Of String)("StockLocationStockLocationName")))
+    Next
     Dim palletId = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 2, Nothing, Nothing).ReturnValue)
 
     Assert.Contains("Dispatch Pallet 'P0' does not exist", dal.SalesOrderLine_DispatchPalletStockLocationID.Execute(dispatchOrderId, "P0", Nothing, CInt(cage.Substring(1))).ErrorMessage)
