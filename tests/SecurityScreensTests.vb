@@ -217,18 +217,23 @@ Public Class SecurityScreensTests
     Dim grid = screen.Grid
     WaitUntil(Function() OnUI(Of Boolean)(_form, Function() grid.Data IsNot Nothing AndAlso grid.Visible), "the return reasons")
     Dim typed = "Reason " & Guid.NewGuid().ToString("N").Substring(0, 8)
-    OnUI(_form, Function()
+    Dim isUnknownEdited = OnUI(_form, Function()
                   Dim view = Descendants(grid).OfType(Of DataGridView)().First()
                   view.Focus()
+                  ' The seeded Unknown's name takes no edit: its rule column (IsNotUnknown) is false.
+                  view.CurrentCell = view.Rows.Cast(Of DataGridViewRow)().First(Function(r) Equals(r.Cells(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME).Value, "Unknown")).Cells(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)
+                  view.BeginEdit(True)
+                  Dim isEdited = view.IsCurrentCellInEditMode
                   view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)
                   view.BeginEdit(True)
                   view.EditingControl.Text = typed
                   view.NotifyCurrentCellDirty(True)
                   view.EditingControl.PreProcessMessage(Message.Create(view.EditingControl.Handle, &H100, New IntPtr(Keys.Tab), IntPtr.Zero))
-                  Return True
+                  Return isEdited
                 End Function)
     Press(_form, screen.GridSaveButton)
     WaitUntil(Function() APSV.DataLayer.ReturnReason.Get().Data.AsEnumerable().Any(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME) = typed), "the saved reason")
+    Assert.False(isUnknownEdited)
     ' The seeded Unknown is active, so a new packet (Asset Pre Check In's Add Packet) is offered it.
     Assert.Contains("Unknown", APSV.DataLayer.ReturnReason.Get(True).Data.AsEnumerable().Select(Function(r) r.Field(Of String)(GALROREN.Common.DAL.Silos.ReturnReason.Fields.RETURNREASONNAME)))
   End Sub

@@ -50,6 +50,12 @@ Namespace Controls.Grids
             AddHandler TelerikGrid.CommandCellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then CommandCellClick(e)
             AddHandler TelerikGrid.CellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowClick(Me, FindColumn(e.ColumnName), New GridRow(Me, e.RowIndex))
             AddHandler TelerikGrid.CellDoubleClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowDoubleClick(Me, New GridRow(Me, e.RowIndex))
+            ' A cell of a column with a rule column takes no edit (typing, a tick, a choice) on a row whose rule
+            ' column is false; a row without its value (a new row) takes them.
+            AddHandler TelerikGrid.GridControl.CellBeginEdit, Sub(s, e)
+                                                                  Dim ruleColumn = FindColumn(TelerikGrid.GridControl.Columns(e.ColumnIndex).Name)?.RuleColumn
+                                                                  If ruleColumn IsNot Nothing Then e.Cancel = Not CBool(If(New GridRow(Me, e.RowIndex).Value(ruleColumn), True))
+                                                              End Sub
             AddHandler TelerikGrid.GridControl.EditingControlShowing, Sub(s, e) RaiseEvent CellEditorInitialised(Me, FindColumn(TelerikGrid.GridControl.CurrentCell.OwningColumn.Name), New GridRow(Me, TelerikGrid.GridControl.CurrentCell.RowIndex))
         End Sub
 

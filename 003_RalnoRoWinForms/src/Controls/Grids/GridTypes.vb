@@ -292,6 +292,7 @@ Namespace Controls.Grids
         Public Property IsRequired As Boolean
         Public Property MaxLength As Integer?
         Public Property FormatString As String
+        ''' <summary>The row's flag column that lets the cell take edits (none: always); the Grid refuses them where it is false.</summary>
         Public Property RuleColumn As String
         Public Property SummaryType As ColumnSummaryType
         Public Property SummaryFormat As String
