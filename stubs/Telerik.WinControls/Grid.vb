@@ -191,7 +191,14 @@ Namespace Telerik.WinControls.UI
                                                              RaiseEvent CommandCellClick(Me, New GridViewCellEventArgs(e.RowIndex, GridControl.Columns(e.ColumnIndex).Name))
                                                          End If
                                                          ' Mono's check box cell toggles without raising CurrentCellDirtyStateChanged: the tick commits here.
-                                                         If TypeOf GridControl.CurrentCell Is DataGridViewCheckBoxCell AndAlso GridControl.IsCurrentCellInEditMode Then GridControl.CommitEdit(DataGridViewDataErrorContexts.Commit)
+                                                         ' It toggles, drawn, where its edit was refused (CellBeginEdit cancelled) too: that toggle is dropped.
+                                                         Dim box = TryCast(GridControl.CurrentCell, DataGridViewCheckBoxCell)
+                                                         If box IsNot Nothing AndAlso GridControl.IsCurrentCellInEditMode Then
+                                                             GridControl.CommitEdit(DataGridViewDataErrorContexts.Commit)
+                                                         ElseIf box IsNot Nothing Then
+                                                             box.EditingCellValueChanged = False
+                                                             GridControl.InvalidateCell(box)
+                                                         End If
                                                      End Sub
             AddHandler GridControl.CellDoubleClick, Sub(s, e) If e.RowIndex >= 0 Then RaiseEvent CellDoubleClick(Me, New GridViewCellEventArgs(e.RowIndex, If(e.ColumnIndex >= 0, GridControl.Columns(e.ColumnIndex).Name, Nothing)))
             AddHandler GridControl.CellClick, Sub(s, e) If e.RowIndex >= 0 Then RaiseEvent CellClick(Me, New GridViewCellEventArgs(e.RowIndex, If(e.ColumnIndex >= 0, GridControl.Columns(e.ColumnIndex).Name, Nothing)))
