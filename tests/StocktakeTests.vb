@@ -204,6 +204,19 @@ Public Class StocktakeTests
     Assert.False(String.IsNullOrEmpty(_dal.StocktakeStockLocation_StockLocationList.Get(stocktake).Data.Rows(0).Field(Of String)(Silos.StocktakeStockLocation_StockLocationList.Fields.COMPLETEDBYUSERINITIALS)))
   End Sub
 
+  ''' <summary>Stock Cages after Clear (issue 69): Filter on a location lists its cage, and the screen stays open.</summary>
+  <Fact>
+  Public Sub StockCagesAfterClearListsTheLocationsCages()
+    Dim cage = CagedAsset("SCC-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+    _dal.ExpireAllCache()
+    Dim screen = OpenScreen(Of StockLocation_StockCage.List.Fields)(GetType(StockLocation_StockCage.List.Configuration), New StockLocation_StockCage.List.SpawnParameters)
+    Assert.Null(Press(screen.FilterPanelClearButton))
+    _form.Invoke(New Action(Sub() screen.LocationIDFilterComboBox.SelectedValue = 1)) ' Location, as picked
+    Assert.Null(Press(screen.FilterPanelFilterButton))
+    Assert.Contains(cage, Ui.OnUI(_form, Function() screen.Grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StockLocation_StockCageList.Fields.STOCKLOCATIONNAME)).ToList()))
+    Assert.Same(screen, Ui.OnUI(_form, Function() CType(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow).Configuration.Fields))
+  End Sub
+
   Private Function OpenScreen(Of TFields)(configuration As Type, spawn As RalnoRo.WinForms.Interfaces.ISpawnParameters) As TFields
     Return Ui.OpenScreen(Of TFields)(_form, Sub() App.MainForm.OpenScreen(configuration, spawn, False))
   End Function

@@ -340,7 +340,7 @@ Namespace StockLocation_StockCage.List
         .LocationIDFilterComboBox.SelectedValue = Nothing
         .StockLocationStockLocationIDFilterComboBox.SelectedValue = Nothing
         .HandlingUnitStockLocationNameFilterTextBox.Value = Nothing
-        .IsInternalFilterCheckBox.IsChecked = Nothing
+        .IsInternalFilterCheckBox.IsChecked = False
         .ConsignmentClientIDFilterComboBox.SelectedValue = Nothing
         .StockCageOwnerClientIDFilterComboBox.SelectedValue = Nothing
         .StockCageReturnReasonIDFilterComboBox.SelectedValue = Nothing
@@ -357,7 +357,7 @@ Namespace StockLocation_StockCage.List
         .LastNonAssetAuditStocktakeDateToFilterDatePicker.Value = Nothing
         .LastAssetAuditStocktakeDateFromFilterDatePicker.Value = Nothing
         .LastAssetAuditStocktakeDateToFilterDatePicker.Value = Nothing
-        ' Defaults leave Internal undecided (Nothing), foreign asset and repatriation unchecked,
+        ' Defaults leave Internal, foreign asset and repatriation unchecked,
         ' and active checked.
         .IsActiveFilterCheckBox.IsChecked = True
 
