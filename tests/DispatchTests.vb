@@ -97,14 +97,16 @@ Public Class DispatchTests
   ''' Dispatch Approval lists the client's assets in stock on no dispatch order and not approved for destruction, with their
   ''' badge and label clients and stock item (its cage, by which the undo list is filtered too);
   ''' approved, an asset leaves that list for the Undo Dispatch Approval list, whose ticked row (Undo) takes it off again.
-  ''' The Owner filter and Approve All for Dispatch take the line's composite owner (check-in leaves its own owner empty).
+  ''' The Owner filter and Approve All for Dispatch take the line's composite owner (check-in leaves its own owner empty), and
+  ''' Approve All and Undo All by handling unit take the cage's handling unit, as the lists do (check-in leaves the line's empty).
   ''' </summary>
   <Fact>
   Public Sub DispatchApprovalListsFreeAssetsAndTheUndoListUndoesThem()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Dispatch approval " & Guid.NewGuid().ToString("N").Substring(0, 6))
     Dim free = "DAF-" & order.SalesOrderID, doomed = "DAD-" & order.SalesOrderID
-    Dim cage = NewCage(_db)
+    Dim unit = "H" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_BatchAddHandlingUnit(handlingunitcount => 1)"))
+    Dim cage = "C" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_AddStockCage(layercount => 1, parentstocklocationname => @p0)", unit))
     Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=free, BadgeClientID:=order.ClientID, LabelClientID:=order.ClientID, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
     CheckIn(dal, order.SalesOrderID, cage, doomed)
     Assert.True(dal.SalesOrder_CalcTotals.Execute(order.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
@@ -129,9 +131,12 @@ Public Class DispatchTests
     Dim undone = dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, row.Field(Of Boolean?)("Undo").GetValueOrDefault())
     Assert.True(undone.Success, undone.ErrorMessage)
     Assert.Equal(0L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)))
-    Dim all = dal.SalesOrderLine_ApproveAllForDispatch.Execute(ConsignmentClientID:=order.ClientID, DispatchOrderID:=dispatchOrderId, OwnerClientID:=order.ClientID)
+    Dim all = dal.SalesOrderLine_ApproveAllForDispatch.Execute(ConsignmentClientID:=order.ClientID, DispatchOrderID:=dispatchOrderId, OwnerClientID:=order.ClientID, HandlingUnitStockLocationName:=unit)
     Assert.True(all.Success, all.ErrorMessage)
     Assert.Equal(dispatchOrderId, CInt(Scalar(_db, "SELECT DispatchOrderID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId)))
+    Dim undoneAll = dal.SalesOrderLine_UndoApproveAllForDispatch.Execute(DispatchOrderID:=dispatchOrderId, HandlingUnitStockLocationName:=unit)
+    Assert.True(undoneAll.Success, undoneAll.ErrorMessage)
+    Assert.Equal(0L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)))
   End Sub
 
   ''' <summary>

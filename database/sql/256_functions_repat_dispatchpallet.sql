@@ -227,7 +227,7 @@ BEGIN
                      AND ($6 IS NULL OR l.failurecategoryid = $6) AND ($7 IS NULL OR l.filterassetmatchtypeid = $7)
                      AND (NOT coalesce($9, false) OR l.isinstorage) AND (NOT coalesce($10, false) OR NOT l.isinstorage)
                      AND ($15 IS NULL OR l.repatassetdecisionid = $15)
-                     AND ($16 IS NULL OR upper(l.handlingunitstocklocationname) = upper($16))
+                     AND ($16 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(l)) = upper(btrim($16)))
                      AND (NOT coalesce($17, false) OR l.isrepatriation) AND dbo.SalesOrderLine_AtLocation(l, $18)
                      AND ($19 IS NULL OR l.returnreasonid = $19) AND ($20 IS NULL OR l.modelgroupid = $20)
                      AND ($21 IS NULL OR l.workflowtypeid = $21));
@@ -256,7 +256,7 @@ BEGIN
                      AND (NOT coalesce($6, false) OR l.isinstorage) AND (NOT coalesce($7, false) OR NOT l.isinstorage)
                      AND ($8 IS NULL OR l.locationid = $8) AND ($9 IS NULL OR l.manufacturerid = $9)
                      AND ($10 IS NULL OR l.salesorderid = $10) AND ($11 IS NULL OR l.repatassetdecisionid = $11)
-                     AND ($12 IS NULL OR upper(l.handlingunitstocklocationname) = upper($12))
+                     AND ($12 IS NULL OR upper(dbo.SalesOrderLine_HandlingUnitName(l)) = upper(btrim($12)))
                      AND ($13 IS NULL OR l.criticalfailurecategoryid = $13) AND ($14 IS NULL OR l.consignmentclientid = $14)
                      AND dbo.SalesOrderLine_AtLocation(l, $15));
     IF cardinality(v_ids) = 0 THEN
