@@ -342,7 +342,7 @@ Public Class InvoicingTests
     Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 38, Nothing).ReturnValue)
     Assert.True(dal.ClientPriceItem.Save(5D, priceId, Nothing, Date.Today.AddDays(-1), Nothing, order.ClientID, 38, Nothing).Success)
     Dim markupId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, 54, Nothing).ReturnValue)
-    Assert.True(dal.ClientPriceItem.Save(Nothing, markupId, Nothing, Date.Today.AddDays(-1), 10D, order.ClientID, 54, Nothing).Success)
+    Assert.True(dal.ClientPriceItem.Save(Nothing, markupId, Nothing, Date.Today.AddDays(-1), 0.1D, order.ClientID, 54, Nothing).Success)
     Assert.True(dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing).Success)
     Dim invoiceId = CInt(OrdersData.Scalar(_db, "SELECT ClientInvoiceID FROM dbo.ClientInvoice WHERE SalesOrderID = @p0", order.SalesOrderID))
 
@@ -412,7 +412,7 @@ Public Class InvoicingTests
     Assert.True(dal.DispatchLoad_Dispatch.Execute(loadId).Success)
     For Each t In {38, 55}
       Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, t, Nothing).ReturnValue)
-      Assert.True(dal.ClientPriceItem.Save(If(t = 38, 5D, CType(Nothing, Decimal?)), priceId, Nothing, Date.Today.AddDays(-1), If(t = 55, 25D, CType(Nothing, Decimal?)), order.ClientID, t, Nothing).Success)
+      Assert.True(dal.ClientPriceItem.Save(If(t = 38, 5D, CType(Nothing, Decimal?)), priceId, Nothing, Date.Today.AddDays(-1), If(t = 55, 0.25D, CType(Nothing, Decimal?)), order.ClientID, t, Nothing).Success)
     Next
 
     Assert.True(dal.ClientInvoice_AddSeparate.Execute(order.SalesOrderID, Nothing).Success)

@@ -106,7 +106,7 @@ BEGIN
         THEN dbo.ClientInvoiceLine_TransportCost(l.invoicelinetypeid, l.salesorderid, l.dispatchloadno, l.dispatchorderno) ELSE l.itemcost END AS itemcost) k
     LEFT JOIN LATERAL (
         SELECT cp.clientpriceid, cp.clientpriceref, i.markuppercent, -- a cost plus line's price is its cost with the markup added
-               CASE WHEN l.invoicelinetypeid IN (54, 55) THEN round(k.itemcost * (1 + i.markuppercent / 100), 2) ELSE i.clientprice END AS clientprice
+               CASE WHEN l.invoicelinetypeid IN (54, 55) THEN round(k.itemcost * (1 + i.markuppercent), 2) ELSE i.clientprice END AS clientprice
         FROM dbo.clientprice cp JOIN dbo.clientpriceitem i ON i.clientpriceid = cp.clientpriceid
         WHERE cp.clientid = l.clientid AND cp.invoicelinetypeid = l.invoicelinetypeid
           AND (cp.assettypeid IS NULL OR cp.assettypeid = l.assettypeid)
