@@ -172,14 +172,21 @@ Public Class SecurityScreensTests
     Press(dialog, fields.MainCancelButton)
   End Sub
 
-  ''' <summary>User Roles: "Users &gt;&gt;" on a role's row opens Users listing that role's users.</summary>
+  ''' <summary>User Roles: "Windows Access?" takes no edit; "Users &gt;&gt;" on a role's row opens Users listing that role's users.</summary>
   <Fact>
-  Public Sub UserRolesUsersButtonOpensTheUsersOfThatRole()
+  Public Sub UserRolesWindowsAccessTakesNoTickAndTheUsersButtonOpensTheUsersOfThatRole()
     Dim roleID = APSV.DataLayer.DBUserRole.Get().Data.AsEnumerable().First(Function(r) r.Field(Of String)("USERROLENAME") = "Operative").Field(Of Integer)("USERROLEID")
     Dim name = "role" & Guid.NewGuid().ToString("N").Substring(0, 8)
     Assert.True(APSV.DataLayer.DBUser.Save(Nothing, "Role User", name & "@localhost", True, Nothing, "RU", name, roleID, False, Nothing, Nothing, False, False, Nothing, False, False).Success)
     Dim roles = OpenScreen(Of GALROREN.Main.Screens.DBUserRole.List.Fields)("DBUserRole_List").Grid
     WaitUntil(Function() OnUI(Of Boolean)(_form, Function() roles.Data IsNot Nothing), "the user roles")
+    ' Windows Access? is shown but not editable (its column's permission is ReadOnly): its cell takes no edit.
+    Assert.False(OnUI(_form, Function()
+                               Dim view = Descendants(roles).OfType(Of DataGridView)().First()
+                               view.CurrentCell = view.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(GALROREN.Common.DAL.Silos.DBUserRole.Fields.USERROLENAME).Value) = "Operative").Cells(GALROREN.Common.DAL.Silos.DBUserRole.Fields.ISWINDOWSUSER)
+                               view.BeginEdit(False)
+                               Return view.IsCurrentCellInEditMode
+                             End Function))
     Dim users = Ui.OpenScreen(Of GALROREN.Main.Screens.DBUser.List.Fields)(_form, Sub()
                                                                                    Dim view = Descendants(roles).OfType(Of DataGridView)().First()
                                                                                    Dim row = view.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(GALROREN.Common.DAL.Silos.DBUserRole.Fields.USERROLENAME).Value) = "Operative")

@@ -194,12 +194,14 @@ Public Class ControlPermissionHelper
   ''' screen handles (TextChanged, ToggleStateChanged ...: Client Report Text's boxes) follow their
   ''' other layers, which still lock or hide it. A control's hidden design names (Hidden, Deny ...) leave it
   ''' outside the design layer, shown; only grid columns and tabs are hidden by their design. A required grid column
-  ''' is an input column too, whatever its design (Stock Locations' name, Manufacturer Models' type and model, Nominal Codes' code and name).
+  ''' is an input column too, whatever its design (Stock Locations' name, Manufacturer Models' type and model, Nominal Codes' code and name),
+  ''' and so is one that the screen's state code takes in a grid whose cell changes the screen handles (CellValueChanged: the
+  ''' Consignment Asset Transfers' and Stocktake Add's Selected? ticks; Conveyor Lanes' flags, which its state code only hides, keep their read-only design).
   ''' </summary>
   Private Function IsDesignApplied() As Boolean
     If control.IsFilter Then Return False
     Dim column = TryCast(control, RalnoRo.WinForms.Controls.Grids.GridColumn)
-    If column IsNot Nothing AndAlso column.IsRequired Then Return False
+    If column IsNot Nothing AndAlso (column.IsRequired OrElse _isStateGoverned AndAlso column.Grid IsNot Nothing AndAlso IsChangeHandled(column.Grid)) Then Return False
     Dim baseControl = TryCast(control, RalnoRo.WinForms.Controls.Base.BaseControl)
     If baseControl Is Nothing Then Return True
     ' A full-access design adds nothing, so the handlers (found by reflection, on every read) are looked for last.
@@ -211,7 +213,7 @@ Public Class ControlPermissionHelper
   Private Shared Function IsChangeHandled(baseControl As RalnoRo.WinForms.Controls.Base.BaseControl) As Boolean
     Dim type = baseControl.GetType()
     Do Until type Is GetType(RalnoRo.WinForms.Controls.Base.BaseControl)
-      For Each eventName In {"TextChanged", "ToggleStateChanged", "SelectedValueChanged", "ValueChanged"}
+      For Each eventName In {"TextChanged", "ToggleStateChanged", "SelectedValueChanged", "ValueChanged", "CellValueChanged"}
         Dim field = type.GetField(eventName & "Event", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
         If field IsNot Nothing AndAlso field.GetValue(baseControl) IsNot Nothing Then Return True
       Next

@@ -50,11 +50,14 @@ Namespace Controls.Grids
             AddHandler TelerikGrid.CommandCellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then CommandCellClick(e)
             AddHandler TelerikGrid.CellClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowClick(Me, FindColumn(e.ColumnName), New GridRow(Me, e.RowIndex))
             AddHandler TelerikGrid.CellDoubleClick, Sub(s, e) If Not Settings.WFSV.IsSuppressEvents Then RaiseEvent RowDoubleClick(Me, New GridRow(Me, e.RowIndex))
-            ' A cell of a column with a rule column takes no edit (typing, a tick, a choice) on a row whose rule
-            ' column is false; a row without its value (a new row) takes them.
+            ' A cell of a column whose current permission is not full access takes no edit (typing, a tick, a
+            ' choice), nor one of a column with a rule column on a row whose rule column is false; a row without
+            ' its value (a new row) takes them.
             AddHandler TelerikGrid.GridControl.CellBeginEdit, Sub(s, e)
-                                                                  Dim ruleColumn = FindColumn(TelerikGrid.GridControl.Columns(e.ColumnIndex).Name)?.RuleColumn
-                                                                  If ruleColumn IsNot Nothing Then e.Cancel = Not CBool(If(New GridRow(Me, e.RowIndex).Value(ruleColumn), True))
+                                                                  Dim column = FindColumn(TelerikGrid.GridControl.Columns(e.ColumnIndex).Name)
+                                                                  If column Is Nothing Then Exit Sub
+                                                                  e.Cancel = column.ControlPermissions.CurrentPermissionType <> PermissionType.FullAccess OrElse
+                                                                      column.RuleColumn IsNot Nothing AndAlso Not CBool(If(New GridRow(Me, e.RowIndex).Value(column.RuleColumn), True))
                                                               End Sub
             AddHandler TelerikGrid.GridControl.EditingControlShowing, Sub(s, e) RaiseEvent CellEditorInitialised(Me, FindColumn(TelerikGrid.GridControl.CurrentCell.OwningColumn.Name), New GridRow(Me, TelerikGrid.GridControl.CurrentCell.RowIndex))
         End Sub
@@ -132,6 +135,7 @@ Namespace Controls.Grids
         Private Sub RebuildColumns()
             TelerikGrid.Columns.Clear()
             For Each column In _columns
+                column.Grid = Me
                 Dim telerikColumn As GridViewDataColumn
                 ' A column that carries menu items is a drop-down button, whatever kind it names.
                 Dim kind = If(column.DropDownButtonMenuItems.Count > 0, ColumnType.DropDownButton, column.ColumnType)

@@ -294,6 +294,8 @@ Namespace Controls.Grids
         Public Property FormatString As String
         ''' <summary>The row's flag column that lets the cell take edits (none: always); the Grid refuses them where it is false.</summary>
         Public Property RuleColumn As String
+        ''' <summary>The grid that shows the column (set as it builds its columns).</summary>
+        Friend Property Grid As Grid
         Public Property SummaryType As ColumnSummaryType
         Public Property SummaryFormat As String
         Public Property MinWidth As Integer?
