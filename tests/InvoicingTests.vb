@@ -533,6 +533,22 @@ Public Class InvoicingTests
     Assert.Equal(ids.Reverse(), listed().Select(Function(r) r.Field(Of Integer)("DEBITCREDITINVOICELINETYPEID")))
   End Sub
 
+  ''' <summary>A debit line deleted as the statement's Debit Lines grid deletes it leaves the statement's total at its
+  ''' other lines.</summary>
+  <Fact>
+  Public Sub DeletedDebitLineLeavesTheStatementTotalAtItsOtherLines()
+    Dim dal = OpenDataLayer(_db)
+    Dim clientId = CInt(OrdersData.Scalar(_db, "INSERT INTO dbo.Client (ClientName, IsActive) VALUES ('Debit delete client', true) RETURNING ClientID"))
+    Dim invoiceId = CInt(dal.ClientInvoice_AddManual.Execute(clientId).ReturnValue)
+    Dim lineId = CInt(dal.ClientInvoiceDebitLine.Save(Nothing, invoiceId, "Haulage", 10D, 1, Nothing).ReturnValue)
+    Assert.True(dal.ClientInvoiceDebitLine.Save(Nothing, invoiceId, "Handling", 33D, 1, Nothing).Success)
+    Assert.True(dal.ClientInvoice_CalcTotals.Execute(invoiceId).Success)
+    Assert.Equal(43D, Invoice(dal, invoiceId).Field(Of Decimal)("TotalPriceExcVAT"))
+
+    Assert.True(dal.ClientInvoiceDebitLine.Delete(lineId, Nothing).Success)
+    Assert.Equal(33D, Invoice(dal, invoiceId).Field(Of Decimal)("TotalPriceExcVAT"))
+  End Sub
+
 End Class
 
 ' Client Statements/Invoices and Invoiceable Activity driven in the logged-in program's window (LoggedInWindow of

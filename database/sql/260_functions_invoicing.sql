@@ -386,9 +386,14 @@ END $$;
 
 CREATE FUNCTION dbo.usp_DeleteClientInvoiceCreditLine(ClientInvoiceCreditLineID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
+DECLARE
+    v_invoiceid integer;
 BEGIN
     PERFORM dbo.ClientInvoice_CheckOpen((SELECT t.clientinvoiceid FROM dbo.clientinvoicecreditline t WHERE t.clientinvoicecreditlineid = $1));
-    DELETE FROM dbo.clientinvoicecreditline t WHERE t.clientinvoicecreditlineid = $1;
+    DELETE FROM dbo.clientinvoicecreditline t WHERE t.clientinvoicecreditlineid = $1 RETURNING t.clientinvoiceid INTO v_invoiceid;
+    IF v_invoiceid IS NOT NULL THEN
+        PERFORM dbo.usp_ProcessClientInvoice_CalcTotals(v_invoiceid);
+    END IF;
 END $$;
 
 CREATE FUNCTION dbo.usp_SaveClientInvoiceDebitLine(INOUT ClientInvoiceDebitLineID integer DEFAULT NULL,
@@ -411,9 +416,14 @@ END $$;
 
 CREATE FUNCTION dbo.usp_DeleteClientInvoiceDebitLine(ClientInvoiceDebitLineID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
+DECLARE
+    v_invoiceid integer;
 BEGIN
     PERFORM dbo.ClientInvoice_CheckOpen((SELECT t.clientinvoiceid FROM dbo.clientinvoicedebitline t WHERE t.clientinvoicedebitlineid = $1));
-    DELETE FROM dbo.clientinvoicedebitline t WHERE t.clientinvoicedebitlineid = $1;
+    DELETE FROM dbo.clientinvoicedebitline t WHERE t.clientinvoicedebitlineid = $1 RETURNING t.clientinvoiceid INTO v_invoiceid;
+    IF v_invoiceid IS NOT NULL THEN
+        PERFORM dbo.usp_ProcessClientInvoice_CalcTotals(v_invoiceid);
+    END IF;
 END $$;
 
 CREATE TYPE dbo."usp_getclientinvoicecreditline_list_row" AS ("clientinvoicecreditlineid" integer, "clientinvoiceid" integer, "invoicelineno" text, "itemprice" numeric, "itemqty" integer, "linepriceexcvat" numeric, "ncrref" text, "linetypename" text, "shortdescription" text, "statementversionno" integer, "trafficlightid" integer, "relatedclientinvoicesummarylineno" text, "isfutureversion" boolean, "clientid" integer);
