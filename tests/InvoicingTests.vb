@@ -491,7 +491,7 @@ Public Class InvoicingTests
 
   ''' <summary>A service step's Invoice Line Type drop-down offers its step type's line types; Client Price's editor knows the Caps
   ''' Replaced type; a client price is named by its line type (the Client Price drop-downs) and a Cost Plus Basis one is priced
-  ''' by mark-up.</summary>
+  ''' by mark-up, which the Client Prices export shows as a percent.</summary>
   <Fact>
   Public Sub LineTypesFollowTheirStepTypeAndAClientPriceIsNamedByItsLineType()
     Dim dal = OpenDataLayer(_db)
@@ -511,6 +511,12 @@ Public Class InvoicingTests
     dal.ClientPrice.Save(Nothing, Nothing, clientId, Nothing, Nothing, 45, Nothing)
     dal.ClientPrice.Save(Nothing, Nothing, clientId, Nothing, Nothing, 38, Nothing)
     Assert.Equal({"Cost Plus", "Per Item", "Per Month", "Per Asset"}, dal.ClientPrice_List.Get(ClientID:=clientId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("InvoicePriceBasisName")))
+    ' and its Export to Excel shows a cost plus markup as the screen does (0.25 as 25.00%)
+    Assert.True(dal.ClientPriceItem.Save(Nothing, priceId, Nothing, Date.Today.AddDays(-1), 0.25D, clientId, 54, Nothing).Success)
+    Dim xlsx = New RalnoRo.Reporting.Helpers.ReportHelper(New GALROREN.Common.Reports.ClientPrice.Custom.Report(Date.Today, clientId, Nothing, Nothing, Nothing, Nothing, Nothing, False, False)).RenderAsXLSX()
+    Using package As New OfficeOpenXml.ExcelPackage(New IO.MemoryStream(xlsx))
+      Assert.Contains("25.00%", package.Workbook.Worksheets(1).Cells.Select(Function(c) c.Text))
+    End Using
   End Sub
 
   ''' <summary>Debit &amp; Credit Line Types: a new type goes last in its invoice type's order with who saved it; the ^

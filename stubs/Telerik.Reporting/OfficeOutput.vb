@@ -115,12 +115,12 @@ Namespace Telerik.Reporting.Processing
                 target.Style.Numberformat.Format = If(f = "", If(CDate(v).TimeOfDay = TimeSpan.Zero, "dd/mm/yyyy", "dd/mm/yyyy hh:mm"), f.ToLowerInvariant().Replace("tt", "AM/PM"))
                 Return
             End If
-            Dim standard = Text.RegularExpressions.Regex.Match(f, "^([NnFfCc])(\d*)$")
+            Dim standard = Text.RegularExpressions.Regex.Match(f, "^([NnFfCcPp])(\d*)$")
             If standard.Success Then
                 Dim kind = standard.Groups(1).Value.ToUpperInvariant()
                 Dim decimals = If(standard.Groups(2).Value = "", 2, CInt(standard.Groups(2).Value))
                 Dim whole = If(kind = "F", "0", If(kind = "C", Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencySymbol, "") & "#,##0")
-                target.Style.Numberformat.Format = whole & If(decimals > 0, "." & New String("0"c, decimals), "")
+                target.Style.Numberformat.Format = whole & If(decimals > 0, "." & New String("0"c, decimals), "") & If(kind = "P", "%", "")
             ElseIf f <> "" AndAlso Not f.Any(AddressOf Char.IsLetter) Then
                 target.Style.Numberformat.Format = f
             End If
