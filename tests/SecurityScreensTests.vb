@@ -427,6 +427,48 @@ Public Class SecurityScreensTests
     Assert.NotNull(APSV.DataLayer.DBUser.Get(id).Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.DBUser.Fields.TWOFACTORSECRETKEY))
   End Sub
 
+  ''' <summary>User Roles sorted by a header click: a row typed in starts with Windows Access? (its column's default), and a
+  ''' click at once on another row's Web Access? ticks that row, though the sort held for the typing is applied as it is
+  ''' clicked; Save stores both.</summary>
+  <Fact>
+  Public Sub UserRolesNewRowStartsWithWindowsAccessAndAWebTickOnASortedListLandsOnTheRowClicked()
+    Dim screen = OpenScreen(Of GALROREN.Main.Screens.DBUserRole.List.Fields)("DBUserRole_List")
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() screen.Grid.Data IsNot Nothing), "the user roles")
+    Dim roleID = APSV.DataLayer.DBUserRole.Get().Data.AsEnumerable().First(Function(r) r.Field(Of String)("USERROLENAME") = "Operative").Field(Of Integer)("USERROLEID")
+    Dim name = "zz" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    OnUI(_form, Function()
+                  Dim view = Descendants(screen.Grid).OfType(Of DataGridView)().First()
+                  Dim header = GetType(DataGridView).GetMethod("OnColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                  For i = 1 To 2 ' descending: the new row sorts first
+                    header.Invoke(view, {New DataGridViewCellMouseEventArgs(view.Columns(GALROREN.Common.DAL.Silos.DBUserRole.Fields.USERROLENAME).Index, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
+                  Next
+                  view.Focus()
+                  view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(GALROREN.Common.DAL.Silos.DBUserRole.Fields.USERROLENAME)
+                  view.BeginEdit(True)
+                  view.EditingControl.Text = name
+                  Dim row = view.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(GALROREN.Common.DAL.Silos.DBUserRole.Fields.USERROLENAME).Value) = "Operative")
+                  Dim cell = view.GetCellDisplayRectangle(view.Columns(GALROREN.Common.DAL.Silos.DBUserRole.Fields.ISWEBUSER).Index, row.Index, False)
+                  Dim at = New IntPtr((cell.Y + cell.Height \ 2) << 16 Or (cell.X + cell.Width \ 2))
+                  For Each button In {&H201, &H202} ' the left button pressed and released there
+                    GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {Message.Create(view.Handle, button, New IntPtr(1), at)})
+                  Next
+                  Return True
+                End Function)
+    Try
+      Press(_form, screen.GridSaveButton)
+      Dim roles As IEnumerable(Of DataRow) = Nothing
+      WaitUntil(Function()
+                  roles = APSV.DataLayer.DBUserRole.Get().Data.AsEnumerable()
+                  Return roles.Any(Function(r) r.Field(Of String)("USERROLENAME") = name)
+                End Function, "the saved role")
+      Assert.True(roles.First(Function(r) r.Field(Of String)("USERROLENAME") = name).Field(Of Boolean)(GALROREN.Common.DAL.Silos.DBUserRole.Fields.ISWINDOWSUSER))
+      Assert.True(roles.First(Function(r) r.Field(Of Integer)("USERROLEID") = roleID).Field(Of Boolean)(GALROREN.Common.DAL.Silos.DBUserRole.Fields.ISWEBUSER))
+    Finally
+      ' Operative has no web access again, for the tests that follow.
+      APSV.DataLayer.DBUserRole.Save(roleID, "Operative", False, False, False, Nothing)
+    End Try
+  End Sub
+
   ''' <summary>The six digits an authenticator app shows for the secret at a 30-second step (RFC 6238).</summary>
   Private Shared Function Totp(secret As String, timeStep As Long) As String
     Dim counter = BitConverter.GetBytes(timeStep)

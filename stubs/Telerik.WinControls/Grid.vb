@@ -463,9 +463,29 @@ Namespace Telerik.WinControls.UI
             End Try
         End Sub
 
-        ''' <summary>Another row entered, the held sort is applied again; the cursor stays on the row entered.</summary>
+        ''' <summary>
+        ''' Another row entered, the held sort is applied again; the cursor stays on the row entered. A row entered
+        ''' by a click is sorted in once the button is released: rows moved under the mouse took the click's tick.
+        ''' </summary>
         Protected Overrides Sub OnCurrentCellChanged(e As EventArgs)
             MyBase.OnCurrentCellChanged(e)
+            If Not _isClicking Then ApplyHeldSort()
+        End Sub
+
+        Private _isClicking As Boolean
+
+        Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+            _isClicking = True
+            MyBase.OnMouseDown(e)
+        End Sub
+
+        Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+            MyBase.OnMouseUp(e)
+            _isClicking = False
+            ApplyHeldSort()
+        End Sub
+
+        Private Sub ApplyHeldSort()
             Dim entered = TryCast(CurrentRow?.DataBoundItem, DataRowView)
             If _isAdding OrElse entered Is Nothing OrElse entered.DataView IsNot _heldSort.View OrElse entered.Row Is _addedRow Then Exit Sub
             Dim columnIndex = CurrentCell.ColumnIndex

@@ -177,6 +177,10 @@ Namespace Controls.Grids
             If Not IsInitialised Then Initialise()
             Dim previousKey = If(keyValue, CurrentRow?.Value(If(KeyColumnName, "")))
             Me.Data = data
+            ' A new row starts with its columns' default values.
+            For Each column In _columns.Where(Function(c) c.DefaultValue IsNot Nothing AndAlso data IsNot Nothing AndAlso data.Columns.Contains(c.ColumnName))
+                data.Columns(column.ColumnName).DefaultValue = column.DefaultValue
+            Next
             TelerikGrid.DataSource = data
             IsDirty = data IsNot Nothing AndAlso data.Columns.Contains("COLUMN_ERRORFLAG") AndAlso data.Rows.Cast(Of DataRow)().Any(Function(r) r.RowState <> DataRowState.Deleted AndAlso Object.Equals(r("COLUMN_ERRORFLAG"), True))
             If previousKey IsNot Nothing AndAlso KeyColumnName IsNot Nothing Then SelectRow(previousKey)

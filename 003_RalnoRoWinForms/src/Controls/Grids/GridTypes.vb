@@ -263,6 +263,7 @@ Namespace Controls.Grids
             ' Some screens give the same setting under another parameter name.
             Me.FormatString = If(formatString, defaultCellStyleFormat)
             Me.RuleColumn = ruleColumn
+            Me.DefaultValue = defaultValue
             Me.SummaryType = summaryType
             Me.SummaryFormat = If(summaryFormat, summaryFormatString)
             Me.ButtonName = columnName
@@ -294,6 +295,8 @@ Namespace Controls.Grids
         Public Property FormatString As String
         ''' <summary>The row's flag column that lets the cell take edits (none: always); the Grid refuses them where it is false.</summary>
         Public Property RuleColumn As String
+        ''' <summary>The value a new row starts with (none: empty).</summary>
+        Public Property DefaultValue As Object
         ''' <summary>The grid that shows the column (set as it builds its columns).</summary>
         Friend Property Grid As Grid
         Public Property SummaryType As ColumnSummaryType
