@@ -578,7 +578,7 @@ Public Class AssetFlowScreensTests
 
   ''' <summary>Service Contract Req Details, opened from its summary with a client and asset type, enables its
   ''' drop-down of that client's contracts of the type; a row ticked with no contract chosen locks it, its Save fails,
-  ''' and after Cancel the drop-down is enabled again.</summary>
+  ''' and after Cancel the drop-down is enabled again; with a contract chosen a row takes the tick and Save assigns it.</summary>
   <Fact>
   Public Sub ServiceContractReqDetailsOffersTheClientsContractsOfTheTypeAgainAfterAFailedSaveIsCancelled()
     Dim order = NewOrder(_db, "AFS contract req")
@@ -610,6 +610,19 @@ Public Class AssetFlowScreensTests
     Next
     Assert.Equal(DBNull.Value, Scalar(_db, "SELECT ServiceContractID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", line.ReturnValue))
     Assert.Equal(PermissionType.FullAccess, comboPermission())
+    ' Once a contract is chosen the Select? tick is taken, and Save gives the ticked line the contract.
+    Assert.True(Ui.OnUI(_form, Function()
+                                 fields.ServiceContractIDComboBox.SelectedValue = contract.ReturnValue
+                                 Dim view = Ui.Descendants(fields.Grid).OfType(Of System.Windows.Forms.DataGridView)().First()
+                                 view.CurrentCell = view.Rows(0).Cells(Silos.SalesOrderLine_IsCheckedInServiceContractReq.Fields.ISSELECTED)
+                                 view.BeginEdit(False)
+                                 Dim isEditing = view.IsCurrentCellInEditMode
+                                 view.EndEdit()
+                                 view.CurrentCell.Value = True
+                                 Return isEditing
+                               End Function))
+    _form.BeginInvoke(New Action(Sub() fields.GridSaveButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() Not IsDBNull(Scalar(_db, "SELECT ServiceContractID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", line.ReturnValue)), "the ticked line's contract")
   End Sub
 
   ''' <summary>Add Stock Cage takes its consignment client and tick boxes; ticking Internal Use Only locks the asset type.</summary>

@@ -705,4 +705,31 @@ Public Class OrdersScreenTests
                                                            End Function))
   End Sub
 
+  ''' <summary>Update Service Contracts: a ticked row locks the Service Contract box; after Cancel it takes a contract again.</summary>
+  <Fact>
+  Public Sub UpdateServiceContractsTakesAContractAgainAfterTicksAreCancelled()
+    Dim order = NewOrder(_db, "USC cancel " & Guid.NewGuid().ToString("N").Substring(0, 8))
+    Assert.True(GALROREN.Common.Helpers.APSV.DataLayer.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:="USCC-" & order.SalesOrderID, AssetTypeID:=1).Success)
+    Dim screen = Ui.OpenScreen(Of GALROREN.Main.Screens.SalesOrderLine_OriginalServiceContract.Details.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrderLine_OriginalServiceContract.Details.Configuration),
+                           New GALROREN.Main.Screens.SalesOrderLine_OriginalServiceContract.Details.SpawnParameters With {.ConsignmentClientID = order.ClientID, .SalesOrderID = order.SalesOrderID}, False))
+    Ui.OnUI(_form, Function()
+                     screen.OriginalAssetTypeIDFilterComboBox.SelectedValue = 1
+                     screen.FilterPanelFilterButton.ButtonControl.PerformClick()
+                     Return True
+                   End Function)
+    Ui.WaitUntil(Function() Ui.OnUI(Of Boolean)(_form, Function() screen.Grid.Data IsNot Nothing AndAlso screen.Grid.Data.Rows.Count = 1), "the order's line")
+    Dim boxPermission = Function() Ui.OnUI(_form, Function() screen.OriginalServiceContractIDComboBox.ControlPermissions.CurrentPermissionType)
+    Ui.OnUI(_form, Function()
+                     Ui.Descendants(screen.Grid).OfType(Of System.Windows.Forms.DataGridView)().First().Rows(0).Cells(GALROREN.Common.DAL.Silos.SalesOrderLine_OriginalServiceContractList.Fields.ISSELECTED).Value = True
+                     Return True
+                   End Function)
+    Assert.NotEqual(RalnoRo.WinForms.Security.PermissionType.FullAccess, boxPermission())
+    Ui.OnUI(_form, Function()
+                     screen.GridCancelButton.ButtonControl.PerformClick()
+                     Return True
+                   End Function)
+    Assert.Equal(RalnoRo.WinForms.Security.PermissionType.FullAccess, boxPermission())
+  End Sub
+
 End Class

@@ -584,7 +584,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = nonModalPermissionType
                     .FilterPanelClearButton.ControlPermissions.ModalPermissionType = nonModalPermissionType
                     .EditSalesOrderButton.ControlPermissions.ModalPermissionType = nonModalPermissionType
-                    If userInteractionType = UserInteractionType.ValueChanged Then
+                    If userInteractionType = UserInteractionType.ValueChanged OrElse userInteractionType = UserInteractionType.Screen Then
                         .OriginalServiceContractIDComboBox.ControlPermissions.ModalPermissionType = modalPermissionType
                     ElseIf userInteractionType = UserInteractionType.ControlValueSelected Then
                         .Grid.ControlPermissions.ModalPermissionType = modalPermissionType

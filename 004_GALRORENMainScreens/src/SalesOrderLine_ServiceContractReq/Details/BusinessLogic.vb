@@ -1035,6 +1035,7 @@ Public Class BusinessLogic
                 'Place code to handle if Item is changed on the screen here
                 Grid_RefreshControlPermissions(UserInteractionType.NoAction, Nothing)
                 RefreshState()
+                RefreshState_Grid()
 
             End With
 
