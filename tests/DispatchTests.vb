@@ -440,7 +440,7 @@ Public Class HiddenTabTests
 
 End Class
 
-''' <summary>Asset Destruction (Dispatch menu) and Certificate of Destruction in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
+''' <summary>Asset Destruction (Dispatch menu), Certificate of Destruction and Add Dispatch Pallets to Dispatch Load in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
 <Collection("database")>
 Public Class AssetDestructionScreenTests
   Implements IClassFixture(Of LoggedInWindow)
@@ -503,6 +503,39 @@ Public Class AssetDestructionScreenTests
     Scalar(_db, "SELECT dbo.usp_SaveDestructionCertificate_FileRef(7, 8, @p0)", id)
     Ui.OpenScreen(Of GALROREN.Main.Screens.DestructionCertificate.Details.Fields)(_form, open)
     Assert.Equal(("Signed", CType(8, Integer?)), shown())
+  End Sub
+
+  ''' <summary>Add Dispatch Pallets to Dispatch Load: a closed pallet's Selected? takes the tick, and Assign puts the ticked pallet on the load.</summary>
+  <Fact>
+  Public Sub TickedPalletIsAssignedToTheLoad()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Pallet tick " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim serial = "PTK-" & order.SalesOrderID
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), serial)
+    Dim dispatchOrderId = CInt(dal.DispatchOrder.Save("PO-1", order.ClientID, Nothing, Nothing, order.ClientID, Nothing, Nothing, True, 1, False, Nothing).ReturnValue)
+    Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial))
+    Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
+    Assert.True(dal.DispatchOrder_AvailableToProcess.Execute(dispatchOrderId, False).Success)
+    Dim palletId = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 1, Nothing, Nothing).ReturnValue)
+    Assert.True(dal.SalesOrderLine_DispatchLayerStockLocationID.Execute("1", "P" & palletId, Nothing, lineId, dispatchOrderId, Nothing, Nothing, Nothing, Nothing).Success)
+    Assert.True(dal.StockLocation_CloseDispatchPallet.Execute(False, palletId).Success)
+    Dim loadId = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDE", Nothing, False).ReturnValue)
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.StockLocation_AssignDispatchLoad.Details.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.StockLocation_AssignDispatchLoad.Details.Configuration), New GALROREN.Main.Screens.StockLocation_AssignDispatchLoad.Details.SpawnParameters With {.DispatchLoadID = loadId}, False))
+
+    ' A click on the pallet's Selected? box.
+    Dim assignEnabled = Ui.OnUI(_form, Function()
+                                         fields.DispatchPalletStockLocationNameFilterTextBox.Value = "P" & palletId
+                                         fields.FilterPanelFilterButton.ButtonControl.PerformClick()
+                                         Dim view = Ui.Descendants(fields.Grid).OfType(Of System.Windows.Forms.DataGridView)().First()
+                                         Dim tick = view.Rows(0).Cells(GALROREN.Common.DAL.Silos.StockLocation_DispatchPalletIsCompleteOrClosedList.Fields.ISSELECTED)
+                                         view.CurrentCell = tick
+                                         GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellEventArgs(tick.ColumnIndex, tick.RowIndex)})
+                                         Return CType(fields.MainSaveButton.ButtonControl, System.Windows.Forms.Control).Enabled
+                                       End Function)
+    Assert.True(assignEnabled)
+    _form.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() Convert.ToString(Scalar(_db, "SELECT DispatchLoadID FROM dbo.StockLocation WHERE StockLocationID = @p0", palletId)) = CStr(loadId), "the pallet on the load")
   End Sub
 
 End Class

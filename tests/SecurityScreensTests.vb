@@ -427,6 +427,35 @@ Public Class SecurityScreensTests
     Assert.NotNull(APSV.DataLayer.DBUser.Get(id).Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.DBUser.Fields.TWOFACTORSECRETKEY))
   End Sub
 
+  ''' <summary>Stock Locations: a new place typed into the grid takes the Exclude From Storage Invoicing? tick, and Save stores it.</summary>
+  <Fact>
+  Public Sub StockLocationsNewPlaceTakesTheExcludeFromStorageInvoicingTickThatSaveStores()
+    Dim screen = OpenScreen(Of GALROREN.Main.Screens.StockLocation_StockLocation.List.Fields)("StockLocation_StockLocation_List")
+    OnUI(_form, Function()
+                  screen.LocationIDFilterComboBox.SelectedValue = 1
+                  Return True
+                End Function)
+    Press(_form, screen.FilterPanelFilterButton)
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() screen.Grid.Data IsNot Nothing AndAlso screen.Grid.Visible), "the stock locations")
+    Dim name = "Rack " & Guid.NewGuid().ToString("N").Substring(0, 8)
+    OnUI(_form, Function()
+                  Dim view = Descendants(screen.Grid).OfType(Of DataGridView)().First()
+                  view.Focus()
+                  view.CurrentCell = view.Rows(view.Rows.Count - 1).Cells(GALROREN.Common.DAL.Silos.StockLocation_StockLocationList.Fields.STOCKLOCATIONNAME)
+                  view.BeginEdit(True)
+                  view.EditingControl.Text = name
+                  view.NotifyCurrentCellDirty(True)
+                  view.CommitEdit(DataGridViewDataErrorContexts.Commit)
+                  ' A click on the tick: the cell's edit begins (where it is taken) and the box toggles.
+                  Dim tick = view.CurrentRow.Cells(GALROREN.Common.DAL.Silos.StockLocation_StockLocationList.Fields.ISEXCLUDEFROMSTORAGEINVOICING)
+                  view.CurrentCell = tick
+                  GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New DataGridViewCellEventArgs(tick.ColumnIndex, tick.RowIndex)})
+                  Return True
+                End Function)
+    Press(_form, screen.GridSaveButton)
+    Assert.True(CBool(RunSql(_db, "SELECT IsExcludeFromStorageInvoicing FROM dbo.StockLocation WHERE StockLocationName = @p0", name)))
+  End Sub
+
   ''' <summary>The six digits an authenticator app shows for the secret at a 30-second step (RFC 6238).</summary>
   Private Shared Function Totp(secret As String, timeStep As Long) As String
     Dim counter = BitConverter.GetBytes(timeStep)
