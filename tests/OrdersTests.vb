@@ -732,4 +732,20 @@ Public Class OrdersScreenTests
     Assert.Equal(RalnoRo.WinForms.Security.PermissionType.FullAccess, boxPermission())
   End Sub
 
+  ''' <summary>Repat Asset Industry List: a row's "Owner Details &gt;&gt;" opens Client Details of the row's client.</summary>
+  <Fact>
+  Public Sub RepatAssetIndustryListOwnerDetailsOpensTheRowsClient()
+    Dim client = NewOrder(_db, "Industry owner " & Guid.NewGuid().ToString("N").Substring(0, 8)).ClientID
+    Assert.True(GALROREN.Common.Helpers.APSV.DataLayer.Contact.Save(Nothing, client, Nothing, Nothing, "ind@example.com", Nothing, "Ind", True, False, "List", Nothing, Nothing, Nothing, Nothing, Nothing, False, True, False, False, False, False, False).Success)
+    Dim list = Ui.OpenScreen(Of GALROREN.Main.Screens.Contact_RepatAssetAllOwnerRecipient.List.Fields)(_form,
+                 Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.Contact_RepatAssetAllOwnerRecipient.List.Configuration), New GALROREN.Main.Screens.Contact_RepatAssetAllOwnerRecipient.List.SpawnParameters(), False))
+    Dim view = Ui.OnUI(_form, Function() Ui.Descendants(list.Grid).OfType(Of System.Windows.Forms.DataGridView)().First())
+    Ui.WaitUntil(Function() Ui.OnUI(Of Boolean)(_form, Function() view.Rows.Cast(Of System.Windows.Forms.DataGridViewRow)().Any(Function(r) client.Equals(r.Cells(GALROREN.Common.DAL.Silos.Contact_RepatAssetAllOwnerRecipientList.Fields.CLIENTID).Value))), "the client's row")
+    Dim details = Ui.OpenScreen(Of GALROREN.Main.Screens.Client.Details.Fields)(_form, Sub()
+                    Dim row = view.Rows.Cast(Of System.Windows.Forms.DataGridViewRow)().First(Function(r) client.Equals(r.Cells(GALROREN.Common.DAL.Silos.Contact_RepatAssetAllOwnerRecipientList.Fields.CLIENTID).Value))
+                    GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellEventArgs(view.Columns("GRID_EDITCLIENTBUTTON").Index, row.Index)})
+                  End Sub)
+    Assert.Equal(client, Ui.OnUI(_form, Function() details.ClientID))
+  End Sub
+
 End Class

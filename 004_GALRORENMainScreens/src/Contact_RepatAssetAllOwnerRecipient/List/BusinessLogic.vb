@@ -85,6 +85,13 @@ Namespace Contact_RepatAssetAllOwnerRecipient.List
             'DON'T REMOVE - TOOLBAR COUPLING FOR COG/CM/GFI/IF ETC...
 
         End Sub
+
+        Public Sub Grid_ButtonClick(sender As Object, buttonName As String, row As RalnoRo.WinForms.Controls.Grids.GridRow)
+            ' Rows without a ClientID open nothing.
+            If buttonName = "GRID_EDITCLIENTBUTTON" AndAlso row(Fields.Grid_Columns.ClientID) IsNot Nothing Then
+                RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(Client.Details.Configuration), New Client.Details.SpawnParameters With {.ClientID = row(Fields.Grid_Columns.ClientID)})
+            End If
+        End Sub
 #End Region
 
     End Class
