@@ -214,9 +214,10 @@ Public Class ClientModelGroupScreenTests
   End Sub
 
   ''' <summary>Client Details' Model Group Item Repat Asset (an owner's tab): a row's Model Group drop-down and the tab's
-  ''' Model Group filter offer the client's repat groups of its asset type, not its foreign ones.</summary>
+  ''' Model Group filter offer the client's repat groups of its asset type, not its foreign ones; its Model Group Repat Asset
+  ''' tab's Is Default takes no tick (no save stores it), while the group's name and Is Active take edits.</summary>
   <Fact>
-  Public Sub RepatModelGroupItemOffersOnlyTheClientsRepatGroups()
+  Public Sub RepatModelGroupItemOffersOnlyTheClientsRepatGroupsAndIsDefaultTakesNoTick()
     Dim dal = OpenDal(_db)
     Dim clientId = NewClient(_db, "Repat items")
     Assert.True(dal.ClientTypeItem_IsSelected.Execute(clientId, 1, True).Success)
@@ -239,6 +240,17 @@ Public Class ClientModelGroupScreenTests
                                  End Function)
 
     Assert.Equal({"Repat " & clientId, "Repat " & clientId}, offered)
+    ' Model Group Repat Asset: Is Default, which no save stores, takes no tick; the name and Is Active take edits.
+    Dim edits = Ui.OnUI(_form, Function()
+                                 fields.Tabs.SelectTab("ModelGroup_RepatAsset")
+                                 Dim grid = fields.ModelGroup_RepatAssetGrid.Controls.OfType(Of Telerik.WinControls.UI.RadGridView)().Single().GridControl
+                                 Return {"ISDEFAULT", "MODELGROUPNAME", "ISACTIVE"}.Select(Function(c)
+                                                                                            grid.CurrentCell = grid.Rows(0).Cells(c)
+                                                                                            grid.BeginEdit(False)
+                                                                                            Return grid.IsCurrentCellInEditMode AndAlso grid.CancelEdit()
+                                                                                          End Function).ToArray()
+                               End Function)
+    Assert.Equal({False, True, True}, edits)
   End Sub
 
 End Class
