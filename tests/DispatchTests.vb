@@ -505,37 +505,45 @@ Public Class AssetDestructionScreenTests
     Assert.Equal(("Signed", CType(8, Integer?)), shown())
   End Sub
 
-  ''' <summary>Add Dispatch Pallets to Dispatch Load: a closed pallet's Selected? takes the tick, and Assign puts the ticked pallet on the load.</summary>
+  ''' <summary>Add Dispatch Pallets to Dispatch Load: a closed pallet's Selected? takes the tick, and Assign puts the ticked pallet on the load;
+  ''' a pallet ticked and unticked again stays off it.</summary>
   <Fact>
   Public Sub TickedPalletIsAssignedToTheLoad()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Pallet tick " & Guid.NewGuid().ToString("N").Substring(0, 6))
     Dim serial = "PTK-" & order.SalesOrderID
-    CheckIn(dal, order.SalesOrderID, NewCage(_db), serial)
+    CheckIn(dal, order.SalesOrderID, NewCage(_db), serial, serial & "-2")
     Dim dispatchOrderId = CInt(dal.DispatchOrder.Save("PO-1", order.ClientID, Nothing, Nothing, order.ClientID, Nothing, Nothing, True, 1, False, Nothing).ReturnValue)
-    Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial))
-    Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)
+    Dim lineIds = {serial, serial & "-2"}.Select(Function(s) CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", s))).ToList()
+    lineIds.ForEach(Sub(lineId) Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success))
     Assert.True(dal.DispatchOrder_AvailableToProcess.Execute(dispatchOrderId, False).Success)
-    Dim palletId = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 1, Nothing, Nothing).ReturnValue)
-    Assert.True(dal.SalesOrderLine_DispatchLayerStockLocationID.Execute("1", "P" & palletId, Nothing, lineId, dispatchOrderId, Nothing, Nothing, Nothing, Nothing).Success)
-    Assert.True(dal.StockLocation_CloseDispatchPallet.Execute(False, palletId).Success)
+    For Each lineId In lineIds
+      Dim palletId = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 1, Nothing, Nothing).ReturnValue)
+      Assert.True(dal.SalesOrderLine_DispatchLayerStockLocationID.Execute("1", "P" & palletId, Nothing, lineId, dispatchOrderId, Nothing, Nothing, Nothing, Nothing).Success)
+      Assert.True(dal.StockLocation_CloseDispatchPallet.Execute(False, palletId).Success)
+    Next
     Dim loadId = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDE", Nothing, False).ReturnValue)
     Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.StockLocation_AssignDispatchLoad.Details.Fields)(_form,
                    Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.StockLocation_AssignDispatchLoad.Details.Configuration), New GALROREN.Main.Screens.StockLocation_AssignDispatchLoad.Details.SpawnParameters With {.DispatchLoadID = loadId}, False))
 
-    ' A click on the pallet's Selected? box.
-    Dim assignEnabled = Ui.OnUI(_form, Function()
-                                         fields.DispatchPalletStockLocationNameFilterTextBox.Value = "P" & palletId
-                                         fields.FilterPanelFilterButton.ButtonControl.PerformClick()
-                                         Dim view = Ui.Descendants(fields.Grid).OfType(Of System.Windows.Forms.DataGridView)().First()
-                                         Dim tick = view.Rows(0).Cells(GALROREN.Common.DAL.Silos.StockLocation_DispatchPalletIsCompleteOrClosedList.Fields.ISSELECTED)
-                                         view.CurrentCell = tick
-                                         GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellEventArgs(tick.ColumnIndex, tick.RowIndex)})
-                                         Return CType(fields.MainSaveButton.ButtonControl, System.Windows.Forms.Control).Enabled
-                                       End Function)
-    Assert.True(assignEnabled)
+    ' Clicks on the pallets' Selected? boxes: the first pallet ticked and unticked again, the second ticked.
+    Dim shown = Ui.OnUI(_form, Function()
+                                 fields.DispatchOrderIDFilterComboBox.SelectedValue = dispatchOrderId
+                                 fields.FilterPanelFilterButton.ButtonControl.PerformClick()
+                                 Dim view = Ui.Descendants(fields.Grid).OfType(Of System.Windows.Forms.DataGridView)().First()
+                                 For Each i In {0, 0, 1}
+                                   Dim tick = view.Rows(i).Cells(GALROREN.Common.DAL.Silos.StockLocation_DispatchPalletIsCompleteOrClosedList.Fields.ISSELECTED)
+                                   view.CurrentCell = tick
+                                   GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellEventArgs(tick.ColumnIndex, tick.RowIndex)})
+                                 Next
+                                 Dim pallet = Function(i As Integer) CInt(view.Rows(i).Cells(GALROREN.Common.DAL.Silos.StockLocation_DispatchPalletIsCompleteOrClosedList.Fields.DISPATCHPALLETSTOCKLOCATIONID).Value)
+                                 Return (Unticked:=pallet(0), Ticked:=pallet(1), AssignEnabled:=CType(fields.MainSaveButton.ButtonControl, System.Windows.Forms.Control).Enabled)
+                               End Function)
+    Assert.True(shown.AssignEnabled)
     _form.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
-    Ui.WaitUntil(Function() Convert.ToString(Scalar(_db, "SELECT DispatchLoadID FROM dbo.StockLocation WHERE StockLocationID = @p0", palletId)) = CStr(loadId), "the pallet on the load")
+    Ui.WaitUntil(Function() Convert.ToString(Scalar(_db, "SELECT DispatchLoadID FROM dbo.StockLocation WHERE StockLocationID = @p0", shown.Ticked)) = CStr(loadId), "the ticked pallet on the load")
+    ' The rows are saved in grid order, so the unticked pallet's turn has passed.
+    Assert.Equal("", Convert.ToString(Scalar(_db, "SELECT DispatchLoadID FROM dbo.StockLocation WHERE StockLocationID = @p0", shown.Unticked)))
   End Sub
 
 End Class

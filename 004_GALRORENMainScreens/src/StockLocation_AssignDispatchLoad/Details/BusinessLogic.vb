@@ -184,15 +184,13 @@ Namespace StockLocation_AssignDispatchLoad.Details
 
                 Grid_GridChanged(sender, row)
 
-                ' Unticking IsSelected sets an unset HASCHANGED to False. A row already flagged
-                ' True keeps True.
+                ' Unticking IsSelected sets HASCHANGED to False (the grid has just set it True), so
+                ' the unticked row stays out of the save.
                 If column Is Fields.Grid_Columns.IsSelected Then
                     If row.Value(Fields.Grid_Columns.IsSelected) = False Then
-                        'this column has just been de-selected. if hasChanged is not true then set to false
+                        'this column has just been de-selected. set hasChanged to false
                         'prevent flagging of grid.ishasChanged = false
-                        If row.Value(Fields.Grid_Columns.COLUMN_HASCHANGED) <> True Then
-                            row.Value(Fields.Grid_Columns.COLUMN_HASCHANGED) = False
-                        End If
+                        row.Value(Fields.Grid_Columns.COLUMN_HASCHANGED) = False
                     End If
                 Else
                     ' Editing any other column ticks the row as selected, so that edit is part of
