@@ -95,7 +95,7 @@ Public Class DispatchTests
 
   ''' <summary>
   ''' Dispatch Approval lists the client's assets in stock on no dispatch order and not approved for destruction, with their
-  ''' badge and label clients and stock item (its cage, by which the undo list is filtered too);
+  ''' badge and label clients, stock item (its cage, by which the undo list is filtered too) and the manufacturer checked in with it;
   ''' approved, an asset leaves that list for the Undo Dispatch Approval list, whose ticked row (Undo) takes it off again.
   ''' The Owner filter and Approve All for Dispatch take the line's composite owner (check-in leaves its own owner empty), and
   ''' Approve All and Undo All by handling unit take the cage's handling unit, as the lists do (check-in leaves the line's empty).
@@ -107,7 +107,9 @@ Public Class DispatchTests
     Dim free = "DAF-" & order.SalesOrderID, doomed = "DAD-" & order.SalesOrderID
     Dim unit = "H" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_BatchAddHandlingUnit(handlingunitcount => 1)"))
     Dim cage = "C" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_AddStockCage(layercount => 1, parentstocklocationname => @p0)", unit))
-    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=free, BadgeClientID:=order.ClientID, LabelClientID:=order.ClientID, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
+    Dim maker = "Maker " & order.SalesOrderID ' the line's manufacturer, chosen at check-in
+    Dim makerId = CInt(dal.Manufacturer.Save(Nothing, maker, Nothing, Nothing, Nothing).ReturnValue)
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=free, BadgeClientID:=order.ClientID, LabelClientID:=order.ClientID, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1", ManufacturerID:=makerId).Success)
     CheckIn(dal, order.SalesOrderID, cage, doomed)
     Assert.True(dal.SalesOrder_CalcTotals.Execute(order.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
     Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(AssetSerialNo:=doomed, SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
@@ -120,7 +122,7 @@ Public Class DispatchTests
     Assert.Equal({free}, listed(order.ClientID))
     Dim approvable = dal.SalesOrderLine_DispatchApprovalList.Get(ConsignmentClientID:=order.ClientID).Data.Rows(0)
     Dim clientName = CStr(Scalar(_db, "SELECT ClientName FROM dbo.Client WHERE ClientID = @p0", order.ClientID))
-    Assert.Equal({clientName, clientName, cage}, {approvable.Field(Of String)("BadgeClientName"), approvable.Field(Of String)("LabelClientName"), approvable.Field(Of String)("StockLocationName")})
+    Assert.Equal({clientName, clientName, cage, maker}, {approvable.Field(Of String)("BadgeClientName"), approvable.Field(Of String)("LabelClientName"), approvable.Field(Of String)("StockLocationName"), approvable.Field(Of String)("ManufacturerName")})
 
     Dim lineId = CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", free))
     Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success)

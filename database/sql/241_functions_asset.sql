@@ -64,6 +64,7 @@ BEGIN
             locationid = coalesce((SELECT s.locationid FROM dbo.stocklocation s WHERE s.stocklocationid = v_cage), x.locationid),
             assettypename = (SELECT y.assettypename FROM dbo.assettype y WHERE y.assettypeid = x.assettypeid),
             assetmodelname = (SELECT y.assetmodelname FROM dbo.assetmodel y WHERE y.assetmodelid = x.assetmodelid),
+            manufacturername = (SELECT y.manufacturername FROM dbo.manufacturer y WHERE y.manufacturerid = x.manufacturerid),
             servicetypeid = (SELECT y.servicetypeid FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
             servicecontractfullname = (SELECT y.servicecontractfullname FROM dbo.servicecontract y WHERE y.servicecontractid = x.servicecontractid),
             compositeownerclientid = coalesce(x.ownerclientid, x.suggestedownerclientid, x.compositeownerclientid, x.consignmentclientid),
