@@ -485,18 +485,26 @@ Public Class OrdersTests
 
   ''' <summary>Repatriation Transfer: the lines offered are the Repatriated From client's in stock on its own orders that the
   ''' new consignment client owns (its own owner, else its composite owner), for the transfer order; Add All Assets for
-  ''' Transfer adds just those.</summary>
+  ''' Transfer adds just those whose tick the list takes: not one pending on the client's Invalid Service Contract Transfer.</summary>
   <Fact>
   Public Sub RepatriationTransferOffersAndAddsTheNewOwnersLinesInStock()
     Dim dal = OpenDataLayer(_db)
     Dim a = NewOrder(_db, "Repat from " & Guid.NewGuid().ToString("N"))
     Dim owner = NewOrder(_db, "Repat owner " & a.ClientID)
-    Dim serials = {"RT1-", "RT2-", "RT3-"}.Select(Function(x) x & a.SalesOrderID).ToArray()
+    Dim serials = {"RT1-", "RT2-", "RT3-", "RT4-"}.Select(Function(x) x & a.SalesOrderID).ToArray()
     CheckIn(dal, a.SalesOrderID, NewCage(_db), serials)
     Scalar(_db, "UPDATE dbo.SalesOrderLine SET OwnerClientID = @p1 WHERE AssetSerialNo = @p0", serials(0), owner.ClientID)
     Scalar(_db, "UPDATE dbo.SalesOrderLine SET CompositeOwnerClientID = @p1 WHERE AssetSerialNo = @p0", serials(1), owner.ClientID)
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET OwnerClientID = @p1 WHERE AssetSerialNo = @p0", serials(3), owner.ClientID)
+    Dim contract = Function(clientId As Integer) CInt(dal.ServiceContract.Save(Nothing, clientId, True, Nothing, Nothing, "RTC " & clientId, 1, False, Nothing, True).ReturnValue)
+    Assert.True(dal.SalesOrderLine_ServiceContractID.Execute(ServiceContractID:=contract(owner.ClientID), AssetSerialNo:=serials(3)).Success)
+    contract(a.ClientID)
+    Assert.True(dal.SalesOrderLine_CalcSuggestedServiceContractID.Execute(a.ClientID).Success)
+    Dim invalid = dal.SalesOrder.Save(a.ClientID, Nothing, Nothing, False, Nothing, Nothing, Nothing, False, Nothing, Nothing, 7, Nothing, Nothing, Nothing, Nothing, 1)
+    Assert.Equal(1, dal.SalesOrderTransferLine_ServiceContractID.Execute(CInt(invalid.ReturnValue)).ReturnValue)
     Dim offered = dal.SalesOrderLine_RepatriationTransferList.Get(OwnerClientID:=owner.ClientID, SalesOrderID:=owner.SalesOrderID, ConsignmentClientID:=a.ClientID).Data.AsEnumerable()
-    Assert.Equal(serials.Take(2), offered.Select(Function(r) r.Field(Of String)("AssetSerialNo")))
+    Assert.Equal({serials(0), serials(1), serials(3)}, offered.Select(Function(r) r.Field(Of String)("AssetSerialNo")))
+    Assert.Equal({True, True, False}, offered.Select(Function(r) r.Field(Of Boolean)("IsNotPendingTransfer"))) ' the ticks' rule
     Assert.All(offered, Sub(r) Assert.Equal({owner.SalesOrderID, a.SalesOrderID, owner.ClientID}, {r.Field(Of Integer)("SalesOrderID"), r.Field(Of Integer)("CurrentSalesOrderID"), r.Field(Of Integer)("OwnerClientID")}))
 
     Assert.True(dal.SalesOrderTransferLine_AddAllRepatriation.Execute(SalesOrderID:=owner.SalesOrderID, OwnerClientID:=owner.ClientID, ConsignmentClientID:=a.ClientID).Success)

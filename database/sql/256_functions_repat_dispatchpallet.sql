@@ -147,7 +147,8 @@ BEGIN
     PERFORM dbo.RepatAssetAction_SetCounts($1);
 END $$;
 
--- Transfer lines of a transfer order: one line, or every line in stock the filters select.
+-- Transfer lines of a transfer order: one line, or every line in stock the filters select; as the lists' tick
+-- (IsNotPendingTransfer), not a line pending a transfer.
 CREATE FUNCTION dbo.SalesOrderTransferLine_AddLines(SalesOrderID integer, SalesOrderLineIDs integer[])
 RETURNS void LANGUAGE sql AS $$
     INSERT INTO dbo.salesordertransferline (salesorderid, salesorderlineid, assetserialno, assettypeid, assetmodelid, manufacturerid,
@@ -155,7 +156,7 @@ RETURNS void LANGUAGE sql AS $$
     SELECT $1, l.salesorderlineid, l.assetserialno, l.assettypeid, l.assetmodelid, l.manufacturerid, l.consignmentclientid,
            l.ownerclientid, l.salesorderid, l.servicecontractid, l.locationid
     FROM dbo.salesorderline l
-    WHERE l.salesorderlineid = ANY ($2)
+    WHERE l.salesorderlineid = ANY ($2) AND l.pendingtransfersalesorderid IS NULL
       AND NOT EXISTS (SELECT 1 FROM dbo.salesordertransferline t WHERE t.salesorderid = $1 AND t.salesorderlineid = l.salesorderlineid);
     UPDATE dbo.salesorder o SET hassalesordertransferline = EXISTS (SELECT 1 FROM dbo.salesordertransferline t WHERE t.salesorderid = $1)
     WHERE o.salesorderid = $1;
