@@ -732,4 +732,18 @@ Public Class OrdersScreenTests
     Assert.Equal(RalnoRo.WinForms.Security.PermissionType.FullAccess, boxPermission())
   End Sub
 
+  ''' <summary>Edit Address, as Client Details opens it: Save stays grey while Address Line 1 or Town is empty, lit once both are filled.</summary>
+  <Fact>
+  Public Sub EditAddressSavesOnlyWithAddressLine1AndTown()
+    Dim dialog = Ui.OpenDialog(Of GALROREN.Main.Screens.Address.Editor.Fields)(_form, Sub() RalnoRo.WinForms.Base.App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.Address.Editor.Configuration), New GALROREN.Main.Screens.Address.Editor.SpawnParameters()))
+    Dim f = CType(CObj(dialog.Configuration.Fields), GALROREN.Main.Screens.Address.Editor.Fields)
+    Dim saveLitAfter = Function(box As RalnoRo.WinForms.Controls.TextBoxes.NonMaskedTextBox, text As String) Ui.OnUI(dialog, Function()
+                                                                                                                          box.Value = text
+                                                                                                                          Return CType(f.MainSaveButton.ButtonControl, System.Windows.Forms.Control).Enabled
+                                                                                                                      End Function)
+    Assert.Equal({False, False, True, False}, {saveLitAfter(f.PostCodeTextBox, "BL1 2AB"), saveLitAfter(f.Address1TextBox, "12 Mill Street"), saveLitAfter(f.TownTextBox, "Bolton"), saveLitAfter(f.Address1TextBox, Nothing)})
+    dialog.BeginInvoke(New Action(Sub() f.MainCancelButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "the address dialog to close")
+  End Sub
+
 End Class

@@ -110,7 +110,6 @@ Namespace Security
         FULL_ACCESS = FullAccess
         INCLUDE = FullAccess
         OffDesignEnable = FullAccess
-        OpposeSecurity = FullAccess
         RequiredField = FullAccess
         Shown = FullAccess
         Alternate = FullAccess
@@ -250,6 +249,7 @@ Namespace Security
         State = [ReadOnly]
         Validation = [ReadOnly]
         VisibleButDisabled = [ReadOnly]
+        OpposeSecurity = [ReadOnly]
 
         ' Access denied: the control is hidden.
         Hidden = AccessDenied

@@ -273,11 +273,11 @@ Public Class BusinessLogic
     Try
       With _cfg.Fields
         ' The Filter button is usable only while the filters are valid; otherwise it is shown but
-        ' inactive. The Alt+F shortcut checks this same permission.
+        ' inactive (Invisible greys a button, as at load). The Alt+F shortcut checks this same permission.
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Editable
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Visible
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Invisible
         End If
 
         ' Together with the next check, this clears the cage filter on every location change,
@@ -325,7 +325,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Editable
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Visible
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Invisible
         End If
 
         ' Together with the next check, this clears the layer filter on any cage change, because
@@ -368,7 +368,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Editable
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Visible
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Invisible
         End If
 
 
@@ -402,7 +402,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Editable
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Visible
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Invisible
         End If
 
 

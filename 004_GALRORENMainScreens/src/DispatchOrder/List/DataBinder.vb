@@ -339,7 +339,7 @@ Public Class DataBinder
         If (_cfg.DataBinder.Filters_IsValid) Then
             f.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Execute
         Else
-            f.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.None
+            f.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Hidden
         End If
 
         f = Nothing

@@ -200,7 +200,7 @@ Public Class BusinessLogic
 
   ''' <summary>
   ''' Every filter change follows this rule, repeated in the handlers below. The Filter button gets
-  ''' full permission only while all filters are valid, otherwise Execute only. The cache is
+  ''' full permission only while all filters are valid, otherwise Hidden, which greys it. The cache is
   ''' dropped. Once the screen is initialised, the grid content is hidden and the filter flag
   ''' cleared, so shown rows never reflect filters other than those on screen. Before
   ''' initialisation, filter changes do not hide the content.
@@ -211,7 +211,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.All
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Execute
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
         End If
         Grid_DATA.CacheItem = Nothing
         If _cfg.IsInitialised Then
@@ -236,7 +236,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.All
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Execute
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
         End If
         Grid_DATA.CacheItem = Nothing
         If _cfg.IsInitialised Then
@@ -261,7 +261,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.All
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Execute
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
         End If
         Grid_DATA.CacheItem = Nothing
         If _cfg.IsInitialised Then
@@ -286,7 +286,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.All
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Execute
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
         End If
         Grid_DATA.CacheItem = Nothing
         If _cfg.IsInitialised Then
@@ -311,7 +311,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.All
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Execute
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
         End If
         Grid_DATA.CacheItem = Nothing
         If _cfg.IsInitialised Then
@@ -336,7 +336,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.All
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Execute
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
         End If
         Grid_DATA.CacheItem = Nothing
         If _cfg.IsInitialised Then
@@ -361,7 +361,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.All
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Execute
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
         End If
         Grid_DATA.CacheItem = Nothing
         If _cfg.IsInitialised Then
@@ -386,7 +386,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.All
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Execute
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
         End If
         Grid_DATA.CacheItem = Nothing
         If _cfg.IsInitialised Then
@@ -411,7 +411,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.All
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Execute
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
         End If
         Grid_DATA.CacheItem = Nothing
         If _cfg.IsInitialised Then
@@ -436,7 +436,7 @@ Public Class BusinessLogic
         If _cfg.DataBinder.Filters_IsValid Then
           .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.All
         Else
-          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Execute
+          .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
         End If
         Grid_DATA.CacheItem = Nothing
         If _cfg.IsInitialised Then

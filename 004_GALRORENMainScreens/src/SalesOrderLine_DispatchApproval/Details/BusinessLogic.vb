@@ -451,11 +451,11 @@ Public Class BusinessLogic
 
         Try
             With _cfg.Fields
-                ' Set the Filter Button modal state
+                ' Set the Filter Button modal state (Hidden greys a button that is not a data action)
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 If .ConsignmentClientIDFilterComboBox.SelectedValue Is Nothing Then
@@ -564,7 +564,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 If .OwnerClientIDFilterComboBox.SelectedValue Is Nothing Then
@@ -629,7 +629,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 ' The asset model is cleared before its list is rebuilt, so the model group query
@@ -727,7 +727,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 .ModelGroupIDFilterComboBox.SelectedValue = Nothing
@@ -787,7 +787,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
 
@@ -855,7 +855,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 If .ServiceContractIDFilterComboBox.SelectedValue Is Nothing Then
@@ -919,7 +919,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
 
@@ -963,7 +963,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 ' When Null zero out HandlingUnitStockLocation & HandlingUnitStockLocation name
@@ -1023,7 +1023,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
 
@@ -1062,7 +1062,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
 
@@ -1101,7 +1101,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
 
@@ -1140,7 +1140,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 SalesOrderLine_DispatchApprovalGrid_DATA.CacheItem = Nothing
@@ -1178,7 +1178,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 SalesOrderLine_DispatchApprovalGrid_DATA.CacheItem = Nothing
@@ -1216,7 +1216,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 SalesOrderLine_DispatchApprovalGrid_DATA.CacheItem = Nothing
@@ -1254,7 +1254,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 SalesOrderLine_DispatchApprovalGrid_DATA.CacheItem = Nothing
@@ -1292,7 +1292,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 SalesOrderLine_DispatchApprovalGrid_DATA.CacheItem = Nothing
@@ -1330,7 +1330,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 SalesOrderLine_DispatchApprovalGrid_DATA.CacheItem = Nothing
@@ -1368,7 +1368,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
 
@@ -1410,7 +1410,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 ' The other box is written only when this one becomes checked, so the two handlers
@@ -1455,7 +1455,7 @@ Public Class BusinessLogic
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Write
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
 
                 ' This mirrors the in-storage handler. Checking this box unchecks the other, and
@@ -1610,11 +1610,11 @@ Public Class BusinessLogic
             End If
 
             ' Save is writable only when there is something to save and the grid is valid. For
-            ' example, a dirty grid with no current row fails validation and keeps Save at None.
+            ' example, a dirty grid with no current row fails validation and keeps Save disabled.
             If dataBinderIsDirty AndAlso isValid Then
                 .SalesOrderLine_DispatchApprovalSaveButton.ControlPermissions.ModalPermissionType = PermissionType.Write
             Else
-                .SalesOrderLine_DispatchApprovalSaveButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                .SalesOrderLine_DispatchApprovalSaveButton.ControlPermissions.ModalPermissionType = PermissionType.Disabled
             End If
 
 
@@ -1623,7 +1623,7 @@ Public Class BusinessLogic
             If dataBinderIsDirty OrElse Not .DispatchOrderID.HasValue Then
                 .SalesOrderLine_DispatchApprovalCancelButton.ControlPermissions.ModalPermissionType = PermissionType.Write
             Else
-                .SalesOrderLine_DispatchApprovalCancelButton.ControlPermissions.ModalPermissionType = PermissionType.None
+                .SalesOrderLine_DispatchApprovalCancelButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
             End If
 
 

@@ -234,7 +234,7 @@ Public Class BusinessLogic
             If isDirty AndAlso isValid <> False Then
                 .MainSaveButton.ControlPermissions.ModalPermissionType = PermissionType.SendEvents
             Else
-                .MainSaveButton.ControlPermissions.ModalPermissionType = PermissionType.Visible
+                .MainSaveButton.ControlPermissions.ModalPermissionType = PermissionType.Disabled
             End If
 
             If Not isDirty Then
