@@ -470,7 +470,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
                 If _cfg.DataBinder.Filters_IsValid() Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Allowed
                 Else
-                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Disabled
+                    .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Hidden
                 End If
             End With
         End Sub
