@@ -325,6 +325,26 @@ Public Class SchedulerTests
     Assert.Equal(temporary, MailedPassword(mail))
   End Sub
 
+  ''' <summary>A new user of a role with web access is mailed its verification link by the security job, and once more
+  ''' after Users' Resend Verification Email.</summary>
+  <Fact>
+  Public Sub ResentVerificationIsMailedAgainByTheSecurityJob()
+    Dim name = "web" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim dal = OpenDataLayer()
+    Dim role = dal.DBUserRole.Save(Nothing, "Role " & name, True, False, True, Nothing)
+    Dim saved = dal.DBUser.Save(Nothing, "Web", $"{name}@example.test", True, Nothing, "WE", name, CInt(role.ReturnValue), False, Nothing, Nothing, False, False, Nothing, False, False)
+    Assert.True(saved.Success, saved.ExtendedErrorMessage)
+    RunScheduler()
+    Dim before = _hosts.Messages().Count
+
+    Dim resent = dal.DBUser_VerifyRequest.Execute(CInt(saved.ReturnValue))
+    Assert.True(resent.Success, resent.ExtendedErrorMessage)
+    RunScheduler()
+
+    Threading.Thread.Sleep(500)
+    Assert.Contains("Subject: Verify your", _hosts.Messages().Skip(before).Single(Function(m) m.Contains($"{name}@example.test")))
+  End Sub
+
   ''' <summary>The temporary password in a login mail (its body base64-encoded HTML).</summary>
   Private Shared Function MailedPassword(mail As String) As String
     Dim body = Text.Encoding.UTF8.GetString(Convert.FromBase64String(Text.RegularExpressions.Regex.Split(mail, "\r?\n\r?\n")(1).Replace(vbCr, "").Replace(vbLf, "")))

@@ -2,7 +2,8 @@
 -- hand because a user is also a database login (110_permissions.sql, fn_DBUserLoginName). A new user
 -- gets that login with a temporary password, as a password reset gives one (to be changed at the first
 -- login) and waits for its email, which the security job (596, queued here) sends from DBUser.TemporaryPassword,
--- as for an admin's password reset. A change of Active or User Role queues that job too, which keeps the
+-- as for an admin's password reset; a new user of a role with web access is instead not verified, with a validation
+-- code, and that job mails it the verification link (396). A change of Active or User Role queues that job too, which keeps the
 -- login's role memberships in step. Messages starting with '*' are the screen's validation messages.
 
 CREATE FUNCTION dbo.usp_Permissions_SaveDBUser(INOUT DBUserID integer DEFAULT NULL, DisplayName text DEFAULT NULL,
@@ -34,7 +35,9 @@ BEGIN
             coalesce(IsUseCase4Authorised, false))
         RETURNING u.DBUserID INTO DBUserID;
         PERFORM dbo.fn_SetDBUserPassword(DBUserID, 'Tmp' || substr(md5(random()::text), 1, 9), true);
-        UPDATE dbo.DBUser AS u SET IsAllPasswordResetEmailPending = true WHERE u.DBUserID = usp_Permissions_SaveDBUser.DBUserID;
+        UPDATE dbo.DBUser AS u SET IsAllPasswordResetEmailPending = NOT r.IsWebUser, IsNotVerified = r.IsWebUser,
+            IsAdminSignUp = r.IsWebUser, ValidationCode = CASE WHEN r.IsWebUser THEN md5(random()::text) END
+        FROM dbo.DBUserRole r WHERE r.UserRoleID = u.UserRoleID AND u.DBUserID = usp_Permissions_SaveDBUser.DBUserID;
         PERFORM dbo.usp_System_ProcessDBSchedule_Immediate(596);
     ELSE
         IF EXISTS (SELECT 1 FROM dbo.DBUser u WHERE u.DBUserID = usp_Permissions_SaveDBUser.DBUserID

@@ -198,6 +198,17 @@ RETURNS void LANGUAGE sql AS $$
     UPDATE dbo.DBUser u SET VerifyEmailSentDateTime = localtimestamp WHERE u.DBUserID = $1
 $$;
 
+-- Silos/DBUser_VerifyRequest (Users' Resend Verification Email): the unverified user waits for its mail again, which
+-- the security job queued here sends.
+CREATE FUNCTION dbo.usp_Permissions_ProcessDBUser_VerifyRequest(DBUserID integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+    UPDATE dbo.DBUser u SET VerifyEmailSentDateTime = NULL, ValidationCode = coalesce(u.ValidationCode, md5(random()::text))
+    WHERE u.DBUserID = $1 AND u.IsNotVerified;
+    IF NOT FOUND THEN RAISE EXCEPTION '*This user has already been verified'; END IF;
+    PERFORM dbo.usp_System_ProcessDBSchedule_Immediate(596);
+END $$;
+
 -- Silos/DBUser_IsTwoFactorAuthenticatorEmailPending and _TwoFactorAuthenticatorEmailSent.
 CREATE FUNCTION dbo.usp_Permissions_GetDBUser_IsTwoFactorAuthenticatorEmailPending()
 RETURNS TABLE (CompositeUserName text, DBUserID integer, DisplayName text, EmailAddress text) LANGUAGE sql STABLE AS $$
