@@ -120,6 +120,19 @@ Public Class StockScreensTests
     Assert.All({cage, first, second, rack}, Sub(name) Assert.Contains(name, cells))
   End Sub
 
+  ''' <summary>Handling Unit Details' Save stores the unit's Active?: saved inactive, then active again, returning its ID.</summary>
+  <Fact>
+  Public Sub HandlingUnitIsSavedInactiveThenActiveAgain()
+    Dim dal = OpenDal(_db)
+    Dim unit = CInt(dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, True, 1, Nothing).ReturnValue)
+    For Each active In {False, True}
+      Dim saved = dal.StockLocation_HandlingUnit.Save(active, unit)
+      Assert.True(saved.Success, saved.ErrorMessage)
+      Assert.Equal(unit, CInt(saved.ReturnValue))
+      Assert.Equal(active, CBool(RunSql(_db, "SELECT IsActive FROM dbo.StockLocation WHERE StockLocationID = @p0", unit)))
+    Next
+  End Sub
+
   ''' <summary>
   ''' Lists show what their rows hold (issue 40): an asset checked in to a cage of a place has the place as its Stock
   ''' Location in Assets and its CSV (with its contract's service type), its layer on Needs More Work and who moved it on

@@ -3095,14 +3095,6 @@ RETURNS SETOF dbo."usp_getstocklocation_checkinarea_row" LANGUAGE sql STABLE AS 
     ORDER BY t."stocklocationid"
 $$;
 
--- Silos/StockLocation_HandlingUnit
-CREATE FUNCTION dbo."usp_savestocklocation_handlingunit"()
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    INSERT INTO dbo."stocklocation" DEFAULT VALUES;
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- StocktakeAsset
 -- ----------------------------------------------------------------------------------------------------

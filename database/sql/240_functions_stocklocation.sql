@@ -119,6 +119,17 @@ BEGIN
     END IF;
 END $$;
 
+-- Handling Unit Details' Save: the unit's active flag; its ID comes back.
+CREATE FUNCTION dbo.usp_SaveStockLocation_HandlingUnit(isactive boolean DEFAULT NULL, INOUT stocklocationid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    UPDATE dbo.stocklocation s SET isactive = coalesce($1, false), isnotactive = NOT coalesce($1, false)
+    WHERE s.stocklocationid = $2 AND s.stocklocationtypeid = 7;
+    IF NOT FOUND THEN
+        RAISE EXCEPTION '*Handling Unit % does not exist', $2;
+    END IF;
+END $$;
+
 -- Check-in's new cage for an asset that no suggested cage fits: the cage takes the asset's attributes and status.
 CREATE FUNCTION dbo.usp_ProcessStockLocation_GenerateStockCage(assetid integer DEFAULT NULL, assetmatchtypeid integer DEFAULT NULL,
         assetmodelid integer DEFAULT NULL, assettypeid integer DEFAULT NULL, consignmentclientid integer DEFAULT NULL,
