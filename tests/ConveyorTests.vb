@@ -87,12 +87,17 @@ Public Class ConveyorTests
 
     ' A check-in puts the asset on the conveyor, on that pallet and its order, and is listed with its lane among the API calls;
     ' the order's expected line keeps the asset type and contract the call does not send and gives them to the asset, which is
-    ' Checked In and goes to the All Other Owners lane (3) by the owner its line's totals give it.
+    ' Checked In and goes to the All Other Owners lane (3) by the owner its line's totals give it; the line, which has no
+    ' manufacturer, takes the manufacturer and model the call names.
     Dim serial = "CNV" & Guid.NewGuid().ToString("N").Substring(0, 8)
     Dim contract = RunSql(_db, "INSERT INTO dbo.ServiceContract (ServiceContractName) VALUES (@p0) RETURNING ServiceContractID", serial)
     RunSql(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, AssetTypeID, ServiceContractID) VALUES (@p0, @p1, 1, @p2)", order, serial, contract)
+    Dim model = RunSql(_db, "INSERT INTO dbo.AssetModel (AssetModelName, AssetTypeID) VALUES (@p0, 1) RETURNING AssetModelID", serial)
+    RunSql(_db, "INSERT INTO dbo.Manufacturer (ManufacturerName) VALUES (@p0)", serial & " Ltd")
     logic.AssetCheckIn_ClearButton_Click(Nothing, Nothing)
     fields.AssetSerialNoTextBox.Value = serial
+    fields.AssetModelTextBox.Value = serial
+    fields.ManufacturerTextBox.Value = serial & " Ltd"
     logic.AssetCheckIn_PostButton_Click(Nothing, Nothing)
     Shows(green, fields.AssetCheckInResponseTextBox)
     Dim checkIn = _dal.AssetCheckIn_List.Get(Date.Today, Date.Today).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("AssetSerialNo") = serial)
@@ -103,6 +108,8 @@ Public Class ConveyorTests
     Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("ConsignmentClientName"))
     Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("LabelClientName"))
     Assert.StartsWith("Conveyor client", onConveyor.Field(Of String)("BadgeClientName"))
+    Assert.Equal(serial & " Ltd", onConveyor.Field(Of String)("ManufacturerName"))
+    Assert.Equal(CInt(model), onConveyor.Field(Of Integer?)("AssetModelID"))
     Assert.Equal(1, CInt(RunSql(_db, "SELECT AssetTypeID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", serial)))
     Assert.Equal("1 9 " & CStr(contract), CStr(RunSql(_db, "SELECT AssetTypeID || ' ' || AssetStatusID || ' ' || ServiceContractID FROM dbo.Asset WHERE AssetSerialNo = @p0", serial)))
     Assert.Equal("3", checkIn.Field(Of String)("LaneNo"))

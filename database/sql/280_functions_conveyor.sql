@@ -149,7 +149,8 @@ $$;
 
 -- Checks in the asset of an AssetCheckIn row (saved by usp_SaveAssetCheckIn from the conveyor's call):
 -- in Check In mode the asset is checked in through usp_ProcessSalesOrderLine_CheckIn onto the configured
--- delivery pallet (refused when it is no known delivery pallet; its order's expected line where there is one), its line is put on the conveyor, and the row gets the lane it goes to; otherwise the row gets the error and the error lane.
+-- delivery pallet (refused when it is no known delivery pallet; its order's expected line where there is one) with the
+-- manufacturer and model (and the model's type) the row names, found by name, its line is put on the conveyor, and the row gets the lane it goes to; otherwise the row gets the error and the error lane.
 -- Called again on a row checked in (AssetCheckInFileImport, once its photos are stored), it marks it complete.
 CREATE FUNCTION dbo.usp_ProcessAssetCheckIn_Complete(INOUT AssetCheckinID integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -165,6 +166,7 @@ DECLARE
     v_error text;
     v_warning text;
     v_status integer;
+    v_model record;
 BEGIN
     SELECT * INTO r FROM dbo.AssetCheckIn c WHERE c.AssetCheckInID = usp_ProcessAssetCheckIn_Complete.AssetCheckinID;
     IF NOT FOUND THEN
@@ -191,7 +193,11 @@ BEGIN
             UPDATE dbo.SalesOrderLine l SET IsConveyor = false WHERE l.IsConveyor AND upper(l.AssetSerialNo) = upper(btrim(r.AssetSerialNo));
         END IF;
         SELECT m.SalesOrderLineID INTO v_lineid FROM dbo.usp_GetSalesOrderLine_AssetMatchTypeID(r.AssetSerialNo, SalesOrderID => v_orderid) m;
+        SELECT m.AssetModelID, m.AssetTypeID INTO v_model FROM dbo.AssetModel m
+        WHERE upper(m.AssetModelName) = upper(btrim(r.AssetModel)) ORDER BY m.AssetModelID LIMIT 1;
         v_lineid := dbo.usp_ProcessSalesOrderLine_CheckIn(AssetSerialNo => r.AssetSerialNo, ModuleSerialNo => r.ModuleSerialNo,
+            ManufacturerID => (SELECT m.ManufacturerID FROM dbo.Manufacturer m WHERE upper(m.ManufacturerName) = upper(btrim(r.Manufacturer)) ORDER BY m.ManufacturerID LIMIT 1),
+            AssetModelID => v_model.AssetModelID, AssetTypeID => v_model.AssetTypeID,
             ManufactureYear => r.ManufactureYear, ManufacturerSerialNo => r.ManufacturerSerialNo,
             AssetCheckInID => r.AssetCheckInID, WebUID => r.WebUID, SalesOrderID => v_orderid,
             DeliveryPalletStockLocationID => v_palletid, SalesOrderLineID => v_lineid);
