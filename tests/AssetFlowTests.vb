@@ -20,7 +20,8 @@ Public Class AssetFlowTests
   ''' <summary>Checks an asset in on a new order into layer 1 of a new two-layer cage, as the check-in screen
   ''' does (check in, then the order's totals); gives the cage's ID and the order line's. Without an order given, a new one.</summary>
   Private Function CheckIn(serialNo As String, Optional serviceContractID As Integer? = Nothing, Optional salesOrderID As Integer? = Nothing,
-                           Optional isCheckInPhotoReq As Boolean = False) As (CageID As Integer, LineID As Integer)
+                           Optional isCheckInPhotoReq As Boolean = False, Optional assetTypeID As Integer? = Nothing,
+                           Optional assetModelID As Integer? = Nothing) As (CageID As Integer, LineID As Integer)
     If salesOrderID Is Nothing Then
       Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
       Assert.True(order.Success, order.ExtendedErrorMessage)
@@ -30,7 +31,7 @@ Public Class AssetFlowTests
     Assert.True(cage.Success, cage.ExtendedErrorMessage)
     Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=salesOrderID, AssetSerialNo:=serialNo, ServiceContractID:=serviceContractID,
                                                    StockCageStockLocationName:="C" & cage.ReturnValue, StockLayerStockLocationName:="1",
-                                                   IsCheckInPhotoReq:=isCheckInPhotoReq)
+                                                   IsCheckInPhotoReq:=isCheckInPhotoReq, AssetTypeID:=assetTypeID, AssetModelID:=assetModelID)
     Assert.True(line.Success, line.ExtendedErrorMessage)
     Dim totals = _dal.SalesOrder_CalcTotals.Execute(salesOrderID, Nothing, Nothing, Nothing, False, Nothing)
     Assert.True(totals.Success, totals.ExtendedErrorMessage)
@@ -390,6 +391,21 @@ Public Class AssetFlowTests
     Assert.Equal("AF-NEW-" & tag, Scalar(_db, "SELECT AssetSerialNo FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", placed.LineID))
     Dim stepID = _dal.AssetServiceItem_List.Get(Nothing, placed.LineID).Data.Rows(0).Field(Of Integer)(Silos.AssetServiceItem_List.Fields.ASSETSERVICEITEMID)
     Assert.Equal("AF-NEW-" & tag, _dal.AssetServiceItem.Get(stepID).GetSingleValue(Of String)(Silos.AssetServiceItem.Fields.ASSETSERIALNO, True))
+  End Sub
+
+  ''' <summary>Change Asset Type clears the model of the asset and of its line, so Asset Check In's list shows the new type alone.</summary>
+  <Fact>
+  Public Sub ChangedAssetTypeClearsTheLinesModelInTheCheckInList()
+    Dim serial = "AF-TYPE-" & Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim model = _dal.AssetModel.Save(Nothing, "AF meter model", 3, False, True, Nothing, Nothing, Nothing)
+    CheckIn(serial, assetTypeID:=3, assetModelID:=model.ReturnValue)
+    Dim assetID = _dal.Asset_SimpleSearch.Get(serial).Data.Rows(0).Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)
+    Dim result = _dal.Asset_UpdateAssetType.Execute(assetID, 7)
+    Assert.True(result.Success, result.ExtendedErrorMessage)
+    Dim row = _dal.SalesOrderLine_CheckedInList.Get(False, False, Nothing).Data.Rows.Cast(Of DataRow)() _
+        .Single(Function(r) r.Field(Of String)(Silos.SalesOrderLine_CheckedInList.Fields.ASSETSERIALNO) = serial)
+    Assert.Equal("AMR", row.Field(Of String)(Silos.SalesOrderLine_CheckedInList.Fields.ASSETTYPENAME))
+    Assert.Null(row.Field(Of String)(Silos.SalesOrderLine_CheckedInList.Fields.ASSETMODELNAME))
   End Sub
 
   ''' <summary>An asset destroyed onto a certificate of destruction is locked for destruction on Asset Details, so Undo

@@ -150,7 +150,9 @@ BEGIN
     IF NOT FOUND THEN
         RAISE EXCEPTION '*Asset % does not exist', $1;
     END IF;
-    UPDATE dbo.salesorderline x SET assettypeid = $2 WHERE x.salesorderlineid = (SELECT a.salesorderlineid FROM dbo.asset a WHERE a.assetid = $1);
+    UPDATE dbo.salesorderline x SET assettypeid = $2, assetmodelid = a.assetmodelid FROM dbo.asset a -- the line's model follows the asset's
+    WHERE a.assetid = $1 AND x.salesorderlineid = a.salesorderlineid;
+    PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(assetid => $1);
 END $$;
 
 -- Storage of an asset (its line) or of every asset in a cage starts (Add) or ends (End) today; the count
