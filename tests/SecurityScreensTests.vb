@@ -333,6 +333,15 @@ Public Class SecurityScreensTests
   End Sub
 
   <Fact>
+  Public Sub ErrorLogUserNameFilterFindsTheUsersShortNameInAnyCase()
+    Dim eventName = "SecurityScreensTests " & Guid.NewGuid().ToString("N").Substring(0, 8)
+    GeneralHelpers.LogError(eventName, 4, "logged by the test")
+    ' As the Error Log's Filter asks: a new search text goes to the database; the row's login is galroren_dal, its user name dal.
+    Dim rows = APSV.DataLayer.ErrorLog.Get(APSV.SysDate(), APSV.SysDate(), eventName, UserName:=DatabaseFixture.User.ToUpper()).Data
+    Assert.Equal(eventName, rows.AsEnumerable().Single().Field(Of String)(GALROREN.Common.DAL.Silos.ErrorLog.Fields.EVENTNAME))
+  End Sub
+
+  <Fact>
   Public Sub ClientReportTextSavesTheReportAddressAndAboutNamesTheDatabase()
     Dim text = "Unit 1, Test Street " & Guid.NewGuid().ToString("N").Substring(0, 6)
     Dim screen = OpenScreen(Of GALROREN.Main.Screens.Config_ReportText.Details.Fields)("Config_ReportText_Details")

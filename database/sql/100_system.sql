@@ -127,7 +127,7 @@ RETURNS SETOF dbo.ErrorLog_row LANGUAGE sql STABLE AS $$
       AND ($7 IS NULL OR NOT $7 OR t.IsError)
       AND ($8 IS NULL OR e.MajorVersion = $8)
       AND ($9 IS NULL OR e.MinorVersion = $9)
-      AND ($10 IS NULL OR e.UserName = $10)
+      AND ($10 IS NULL OR upper(regexp_replace(e.UserName, '^[^_]*_', '')) = upper($10))
       AND ($11 IS NULL OR e.WebUserName = $11)
     ORDER BY e.ErrorLogID DESC
 $$;
