@@ -273,6 +273,17 @@ Public Class OrdersTests
                                        added.GetSingleValue(Of Boolean)(Silos.SalesOrder_Add.Fields.ISREPATRIATIONTRANSFER)})
   End Sub
 
+  ''' <summary>X on a saved file and Save on an order's Files tab delete through the Silo: the order's link to the file goes.</summary>
+  <Fact>
+  Public Sub OrderFileDeleteRemovesTheOrdersLinkToTheFile()
+    Dim dal = OpenDataLayer(_db)
+    Dim order = NewOrder(_db, "Order file delete " & Guid.NewGuid().ToString("N"))
+    Dim fileRef = CInt(dal.FileRef.Save("0", ".pdf", "Delivery note", Nothing, Constants.Enums.FileSubType.SalesOrderFile, Nothing, 0D, Nothing).ReturnValue)
+    Dim orderFile = CInt(dal.SalesOrderFile.Save(fileRef, Nothing, order.SalesOrderID).ReturnValue)
+    Assert.True(dal.SalesOrderFile.Delete(orderFile).Success)
+    Assert.Empty(dal.SalesOrderFile.Get(order.SalesOrderID).Data.Rows)
+  End Sub
+
   ''' <summary>
   ''' Destruction: the order's assets are approved by the screen's filters, the batch destruction at their cage
   ''' destroys them and makes one unsigned certificate (the client's address and key contact's phone, its number as the
@@ -754,6 +765,27 @@ Public Class OrdersScreenTests
                     GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellEventArgs(view.Columns("GRID_EDITCLIENTBUTTON").Index, row.Index)})
                   End Sub)
     Assert.Equal(client, Ui.OnUI(_form, Function() details.ClientID))
+  End Sub
+
+  ''' <summary>Repat Asset Imports' action details: X on a saved file lights Save, and Save removes the action's link to the file.</summary>
+  <Fact>
+  Public Sub RepatActionFileXAndSaveRemovesTheActionsLinkToTheFile()
+    Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
+    Dim client = NewOrder(_db, "Repat file " & Guid.NewGuid().ToString("N").Substring(0, 8)).ClientID
+    Dim action = CInt(dal.RepatAssetAction.Save("File delete", client, Nothing, CInt(Constants.Enums.YNAnswer.Yes)).ReturnValue)
+    Dim fileRef = CInt(dal.FileRef.Save("0", ".pdf", "Claim", Nothing, Constants.Enums.FileSubType.RepatAssetAction, Nothing, 0D, Nothing).ReturnValue)
+    Assert.True(dal.RepatAssetActionFile.Save(fileRef, Nothing, action).Success)
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.RepatAssetAction.Details.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.RepatAssetAction.Details.Configuration), New GALROREN.Main.Screens.RepatAssetAction.Details.SpawnParameters With {.RepatAssetActionID = action}, False))
+    Dim view = Ui.OnUI(_form, Function() Ui.Descendants(fields.RepatAssetActionFileGrid).OfType(Of System.Windows.Forms.DataGridView)().First())
+    Ui.WaitUntil(Function() Ui.OnUI(Of Boolean)(_form, Function() view.Rows.Count = 1), "the action's file")
+    Assert.True(Ui.OnUI(_form, Function()
+                                 view.CurrentCell = view.Rows(0).Cells("REPATASSETACTIONFILEGRID_DELETEBUTTON")
+                                 GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellEventArgs(view.CurrentCell.ColumnIndex, 0)})
+                                 Return CType(fields.MainSaveButton.ButtonControl, System.Windows.Forms.Control).Enabled
+                               End Function), "Save lit after X")
+    _form.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() CInt(Scalar(_db, "SELECT count(*)::int FROM dbo.RepatAssetActionFile WHERE RepatAssetActionID = @p0", action)) = 0, "the action's link to the file to go")
   End Sub
 
   ''' <summary>Edit Address, as Client Details opens it: Save stays grey while Address Line 1 or Town is empty, lit once both are filled.</summary>

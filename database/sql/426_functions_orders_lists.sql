@@ -156,7 +156,8 @@ RETURNS SETOF dbo."usp_getcontact_row" LANGUAGE sql STABLE AS $$
 $$;
 
 -- Silos/SalesOrderFile (an order's Files tab) and Silos/RepatAssetActionFile (a repat action's files): the file by
--- its uploaded file's name and sub type; each save records who saved it and when.
+-- its uploaded file's name and sub type; each save records who saved it and when; a delete removes the link row
+-- (the order's or action's link to the file), the file itself stays.
 CREATE TYPE dbo."usp_getsalesorderfile_row" AS ("filerefid" integer, "lastupdatedtext" text, "salesorderfileid" integer, "salesorderid" integer, "filereffullname" text);
 CREATE FUNCTION dbo."usp_getsalesorderfile"("salesorderid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderfile_row" LANGUAGE sql STABLE AS $$
@@ -178,6 +179,11 @@ BEGIN
     UPDATE dbo.salesorderfile AS t SET lastupdatedtext = dbo.SavedByText()
     WHERE t.salesorderfileid = "usp_savesalesorderfile"."salesorderfileid";
 END $$;
+
+CREATE FUNCTION dbo.usp_DeleteSalesOrderFile(salesorderfileid integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    DELETE FROM dbo.salesorderfile t WHERE t.salesorderfileid = $1;
+$$;
 
 CREATE TYPE dbo."usp_getrepatassetactionfile_row" AS ("filerefid" integer, "repatassetactionfileid" integer, "repatassetactionid" integer, "addedtext" text, "filesubtypename" text, "filereffullname" text);
 CREATE FUNCTION dbo."usp_getrepatassetactionfile"("repatassetactionid" integer DEFAULT NULL)
@@ -201,6 +207,11 @@ BEGIN
         UPDATE dbo.repatassetactionfile AS t SET filerefid = $1, repatassetactionid = $3 WHERE t.repatassetactionfileid = $2;
     END IF;
 END $$;
+
+CREATE FUNCTION dbo.usp_DeleteRepatAssetActionFile(repatassetactionfileid integer DEFAULT NULL)
+RETURNS void LANGUAGE sql AS $$
+    DELETE FROM dbo.repatassetactionfile t WHERE t.repatassetactionfileid = $1;
+$$;
 
 -- Silos/SalesOrderAssetType_List and its Process (an order's Asset Types tab), as a client's asset types (253):
 -- every asset type, ticked when the order has it; ticking adds the order's row with when, unticking removes it.

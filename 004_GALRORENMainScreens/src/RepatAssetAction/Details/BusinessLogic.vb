@@ -539,10 +539,10 @@ Namespace RepatAssetAction.Details
         Public Function RepatAssetActionFileGrid_RowIsValid(row As GridRow) As Boolean
             With _cfg.Fields
                 If row Is Nothing Then Return False
-                ' Check validation value of unnamed boolean computed column
+                ' A row marked for deletion is valid, so its delete can be saved
                 Dim isValidCheck As Boolean = CType(row.ValidationValue(Fields.RepatAssetActionFileGrid_Columns.COLUMN_ISDELETED), Boolean)
                 If isValidCheck Then
-                    Return False
+                    Return True
                 Else
                     ' Add any other custom row conditions that need to be checked here
                     Return True
