@@ -393,15 +393,26 @@ Public Class AssetFlowTests
     Assert.Equal("AF-NEW-" & tag, _dal.AssetServiceItem.Get(stepID).GetSingleValue(Of String)(Silos.AssetServiceItem.Fields.ASSETSERIALNO, True))
   End Sub
 
-  ''' <summary>Change Asset Type clears the model of the asset and of its line, so Asset Check In's list shows the new type alone.</summary>
+  ''' <summary>Change Asset Type clears the model of the asset and of its line, so Asset Check In's list shows the new type alone
+  ''' and Asset Details, refreshed after the change, shows no model.</summary>
   <Fact>
   Public Sub ChangedAssetTypeClearsTheLinesModelInTheCheckInList()
     Dim serial = "AF-TYPE-" & Guid.NewGuid().ToString("N").Substring(0, 6)
     Dim model = _dal.AssetModel.Save(Nothing, "AF meter model", 3, False, True, Nothing, Nothing, Nothing)
     CheckIn(serial, assetTypeID:=3, assetModelID:=model.ReturnValue)
     Dim assetID = _dal.Asset_SimpleSearch.Get(serial).Data.Rows(0).Field(Of Integer)(Silos.Asset_SimpleSearch.Fields.ASSETID)
+    RalnoRo.WinForms.Settings.WFSV.CurrentUser = New DBUser With {.DisplayName = "Test", .UserRole = "Admin", .SecurityContext = New SecurityContext(_dal.DBUserPermission.Get(DatabaseFixture.User).Data)}
+    Dim details As New GALROREN.Main.Screens.Asset.Details.Configuration()
+    details.Initialise(New GALROREN.Main.Screens.Asset.Details.SpawnParameters With {.AssetID = assetID})
+    Dim binder As New GALROREN.Main.Screens.Asset.Details.DataBinder(details)
+    binder.RefreshControls()
+    details.IsInitialised = True ' shown
+    Dim modelBox = CType(CType(details, RalnoRo.WinForms.Base.Configuration).Fields, GALROREN.Main.Screens.Asset.Details.Fields).AssetModelIDComboBox.Controls(0)
+    Assert.Equal("AF meter model", modelBox.Text)
     Dim result = _dal.Asset_UpdateAssetType.Execute(assetID, 7)
     Assert.True(result.Success, result.ExtendedErrorMessage)
+    binder.RefreshControls() ' as its Change Asset Type button has the open screen do once the change is saved
+    Assert.Equal("", modelBox.Text)
     Dim row = _dal.SalesOrderLine_CheckedInList.Get(False, False, Nothing).Data.Rows.Cast(Of DataRow)() _
         .Single(Function(r) r.Field(Of String)(Silos.SalesOrderLine_CheckedInList.Fields.ASSETSERIALNO) = serial)
     Assert.Equal("AMR", row.Field(Of String)(Silos.SalesOrderLine_CheckedInList.Fields.ASSETTYPENAME))

@@ -658,11 +658,13 @@ Namespace Telerik.WinControls.UI
                 End If
                 ' Mono moves a bound list's position to -1, which it takes as 0, and so selects the first item again;
                 ' the position now at 0 stays there when the choice is cleared a second time. One change is raised.
+                ' A cleared choice shows no text, also in a list bound anew (where Mono keeps the old list's text).
                 Dim wasSelected = ComboControl.SelectedIndex >= 0
                 _isClearing = True
                 Try
                     ComboControl.SelectedIndex = -1
                     If ComboControl.SelectedIndex >= 0 Then ComboControl.SelectedIndex = -1
+                    ComboControl.Text = Nothing
                 Finally
                     _isClearing = False
                 End Try
