@@ -396,7 +396,7 @@ Public Class AssetFlowTests
   ''' <summary>Change Asset Type clears the model of the asset and of its line, so Asset Check In's list shows the new type alone
   ''' and Asset Details, refreshed after the change, shows no model.</summary>
   <Fact>
-  Public Sub ChangedAssetTypeClearsTheLinesModelInTheCheckInList()
+  Public Sub ChangedAssetTypeClearsTheModelInTheCheckInListAndAssetDetails()
     Dim serial = "AF-TYPE-" & Guid.NewGuid().ToString("N").Substring(0, 6)
     Dim model = _dal.AssetModel.Save(Nothing, "AF meter model", 3, False, True, Nothing, Nothing, Nothing)
     CheckIn(serial, assetTypeID:=3, assetModelID:=model.ReturnValue)
