@@ -212,7 +212,7 @@ Public Class InvoicingTests
 
   ''' <summary>
   ''' Client Statements: Invoiceable Activity sums the order's lines into one row; an open statement query holds the
-  ''' statement at Statement Open Query until it is saved with its resolution.
+  ''' statement at Statement Open Query, also once its resolution is saved, until it is saved with who closed it.
   ''' </summary>
   <Fact>
   Public Sub ActivityIsSummedAndAnOpenQueryHoldsTheStatementUntilResolved()
@@ -229,6 +229,8 @@ Public Class InvoicingTests
 
     Dim query = dal.ClientInvoiceQuery.Save(invoiceId, Nothing, Nothing, Nothing, "Price disputed", "Client", order.ClientID, Nothing)
     Assert.True(query.Success, query.ErrorMessage)
+    Assert.True(dal.ClientInvoiceQuery.Save(invoiceId, CInt(query.ReturnValue), Nothing, "Price confirmed", "Price disputed", "Client", order.ClientID, Nothing).Success)
+    Assert.Equal("Price confirmed", dal.ClientInvoiceQuery_List.Get(invoiceId).Data.Rows(0).Field(Of String)("QueryClosedShortNotes"))
     Assert.True(dal.ClientInvoice_CalcTotals.Execute(invoiceId).Success)
     Assert.Equal("Statement Open Query", Invoice(dal, invoiceId).Field(Of String)("InvoiceStatusName"))
     Assert.True(dal.ClientInvoiceQuery.Save(invoiceId, CInt(query.ReturnValue), 1, "Price confirmed", "Price disputed", "Client", order.ClientID, Nothing).Success)

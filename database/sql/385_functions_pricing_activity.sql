@@ -118,9 +118,9 @@ RETURNS SETOF dbo."usp_getclientpricereview_list_row" LANGUAGE sql STABLE AS $$
     ORDER BY t.pricereviewdate DESC, t.clientpricereviewid DESC
 $$;
 
--- Statement queries (ClientInvoiceQuery.Editor, the Queries tab): a query is open until it is saved with its closing
--- notes or who closed it; the editor then recalculates the statement, whose status an open query holds at Statement Open
--- Query. A query is not added to an approved or cancelled statement.
+-- Statement queries (ClientInvoiceQuery.Editor, the Queries tab): a query is open until it is saved with who closed it
+-- (its closing notes are kept either way); the editor then recalculates the statement, whose status an open query holds
+-- at Statement Open Query. A query is not added to an approved or cancelled statement.
 CREATE FUNCTION dbo.usp_SaveClientInvoiceQuery(ClientInvoiceID integer DEFAULT NULL, INOUT ClientInvoiceQueryID integer DEFAULT NULL,
         QueryClosedByUID integer DEFAULT NULL, QueryClosedNotes text DEFAULT NULL, QueryNotes text DEFAULT NULL,
         QueryByText text DEFAULT NULL, ClientID integer DEFAULT NULL, WebUID integer DEFAULT NULL)
@@ -128,16 +128,16 @@ LANGUAGE plpgsql AS $$
 BEGIN
     IF $2 IS NULL OR $2 = 0 THEN
         PERFORM dbo.ClientInvoice_CheckOpen($1);
-        INSERT INTO dbo.clientinvoicequery AS t (clientinvoiceid, clientid, querynotes, querybytext, webuid, addeddatetime, statementversionno)
-        SELECT $1, coalesce($7, c.clientid), $5, $6, $8, localtimestamp, c.statementversionno FROM dbo.clientinvoice c WHERE c.clientinvoiceid = $1
+        INSERT INTO dbo.clientinvoicequery AS t (clientinvoiceid, clientid, querynotes, querybytext, webuid, addeddatetime, statementversionno, queryclosednotes)
+        SELECT $1, coalesce($7, c.clientid), $5, $6, $8, localtimestamp, c.statementversionno, $4 FROM dbo.clientinvoice c WHERE c.clientinvoiceid = $1
         RETURNING t.clientinvoicequeryid INTO usp_SaveClientInvoiceQuery.ClientInvoiceQueryID;
     ELSE
-        UPDATE dbo.clientinvoicequery t SET querynotes = $5, querybytext = $6 WHERE t.clientinvoicequeryid = $2;
+        UPDATE dbo.clientinvoicequery t SET querynotes = $5, querybytext = $6, queryclosednotes = $4 WHERE t.clientinvoicequeryid = $2;
     END IF;
     UPDATE dbo.clientinvoicequery t SET queryclosedbyuid = $3, queryclosednotes = $4, isclosed = true,
         querycloseddatetime = coalesce(t.querycloseddatetime, localtimestamp),
         queryclosedbyuserdisplayname = (SELECT u.displayname FROM dbo.dbuser u WHERE u.dbuserid = $3)
-    WHERE t.clientinvoicequeryid = usp_SaveClientInvoiceQuery.ClientInvoiceQueryID AND ($3 IS NOT NULL OR nullif(btrim($4), '') IS NOT NULL);
+    WHERE t.clientinvoicequeryid = usp_SaveClientInvoiceQuery.ClientInvoiceQueryID AND $3 IS NOT NULL;
 END $$;
 
 CREATE TYPE dbo."usp_getclientinvoicequery_row" AS ("clientinvoiceid" integer, "clientinvoicequeryid" integer, "queryclosedbyuid" integer, "queryclosednotes" text, "querynotes" text, "isclosed" boolean, "querybytext" text, "clientid" integer, "queryclosedbyuserdisplayname" text, "hasdebitorcreditline" boolean, "statementversionno" integer, "subitletext" text);
