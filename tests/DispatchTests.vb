@@ -340,7 +340,10 @@ Public Class DispatchTests
     Dim load = dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDE", Nothing, False)
     Assert.True(load.Success, load.ErrorMessage)
     Dim loadId = CInt(load.ReturnValue)
-    Assert.True(dal.StockLocation_AssignDispatchPalletDispatchLoadID.Execute(loadId, palletId, False).Success)
+    ' Dispatch Pallet Details' Dispatch Load box and Save put the pallet's assets on the load; X on the load's pallet takes them off.
+    Assert.True(dal.StockLocation_DispatchPallet.Save(True, Nothing, palletId, loadId).Success)
+    Assert.True(dal.StockLocation_AssignDispatchPalletDispatchLoadID.Execute(loadId, palletId, True).Success)
+    Assert.True(dal.StockLocation_DispatchPallet.Save(True, Nothing, palletId, loadId).Success)
     Assert.True(dal.DispatchLoad_Dispatch.Execute(loadId).Success)
     dal.ExpireAllCache()
     Dim shown = dal.DispatchLoad.Get(loadId).Data.Rows(0)

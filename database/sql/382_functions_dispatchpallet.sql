@@ -52,7 +52,7 @@ RETURNS SETOF dbo."usp_getstocklocation_dispatchpalletiscompleteorclosedlist_row
 $$;
 
 -- Dispatch Pallet Details: one pallet with its state (closed, complete, on a load, empty) and what is on it; its save
--- keeps the pallet's active flag, layer count and load.
+-- keeps the pallet's active flag and layer count, and a changed load as Add Dispatch Pallets (and X) set it.
 CREATE TYPE dbo."usp_getstocklocation_dispatchpallet_row" AS ("dispatchpalletmovementcount" integer, "dispatchpalletstocklocationid" integer, "isactive" boolean, "isclosed" boolean, "iscomplete" boolean, "isempty" boolean, "isnotclosed" boolean, "layercount" integer, "locationid" integer, "locationname" text, "stocklocationid" integer, "stocklocationname" text, "stocklocationstatusname" text, "stocklocationstocklocationname" text, "trafficlightid" integer, "dispatchorderid" integer, "parentstocklocationname" text, "dispatchloadid" integer, "subtitletext" text, "addedtext" text, "closedtext" text, "completedtext" text, "isonload" boolean, "totalmovementcount" integer, "salesorderline_isinstockcount" integer);
 CREATE FUNCTION dbo.usp_GetStockLocation_DispatchPallet(StockLocationID integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocklocation_dispatchpallet_row" LANGUAGE sql STABLE AS $$
@@ -72,8 +72,17 @@ $$;
 
 CREATE FUNCTION dbo.usp_SaveStockLocation_DispatchPallet(IsActive boolean DEFAULT NULL, LayerCount integer DEFAULT NULL,
         INOUT DispatchPalletStockLocationID integer DEFAULT NULL, DispatchLoadID integer DEFAULT NULL)
-LANGUAGE sql AS $$
-    UPDATE dbo.stocklocation s SET isactive = coalesce($1, s.isactive), layercount = coalesce($2, s.layercount), dispatchloadid = $4
+LANGUAGE plpgsql AS $$
+DECLARE
+    v_old integer := (SELECT s.dispatchloadid FROM dbo.stocklocation s WHERE s.stocklocationid = $3);
+BEGIN
+    IF v_old IS DISTINCT FROM $4 AND v_old IS NOT NULL THEN
+        PERFORM dbo.usp_ProcessStockLocation_AssignDispatchPalletDispatchLoadID(v_old, $3, true);
+    END IF;
+    IF v_old IS DISTINCT FROM $4 AND $4 IS NOT NULL THEN
+        PERFORM dbo.usp_ProcessStockLocation_AssignDispatchPalletDispatchLoadID($4, $3);
+    END IF;
+    UPDATE dbo.stocklocation s SET isactive = coalesce($1, s.isactive), layercount = coalesce($2, s.layercount)
     WHERE s.stocklocationid = $3 AND s.stocklocationtypeid = 8
-    RETURNING s.stocklocationid
-$$;
+    RETURNING s.stocklocationid INTO DispatchPalletStockLocationID;
+END $$;
