@@ -325,10 +325,10 @@ Public Class SchedulerTests
     Assert.Equal(temporary, MailedPassword(mail))
   End Sub
 
-  ''' <summary>A new user of a role with web access is mailed its verification link by the security job, and once more
-  ''' after Users' Resend Verification Email.</summary>
+  ''' <summary>A new user of a role with web access is mailed its verification link by the security job, once more
+  ''' after Users' Resend Verification Email, and at its new address once Users' editor saves a changed one.</summary>
   <Fact>
-  Public Sub ResentVerificationIsMailedAgainByTheSecurityJob()
+  Public Sub ResentVerificationAndChangedAddressAreMailedByTheSecurityJob()
     Dim name = "web" & Guid.NewGuid().ToString("N").Substring(0, 8)
     Dim dal = OpenDataLayer()
     Dim role = dal.DBUserRole.Save(Nothing, "Role " & name, True, False, True, Nothing)
@@ -343,6 +343,12 @@ Public Class SchedulerTests
 
     Threading.Thread.Sleep(500)
     Assert.Contains("Subject: Verify your", _hosts.Messages().Skip(before).Single(Function(m) m.Contains($"{name}@example.test")))
+    before = _hosts.Messages().Count
+    saved = dal.DBUser.Save(CInt(saved.ReturnValue), "Web", $"new-{name}@example.test", True, Nothing, "WE", name, CInt(role.ReturnValue), False, Nothing, Nothing, False, False, Nothing, False, False)
+    Assert.True(saved.Success, saved.ExtendedErrorMessage)
+    RunScheduler()
+    Threading.Thread.Sleep(500)
+    Assert.Contains("Subject: Verify your", _hosts.Messages().Skip(before).Single(Function(m) m.Contains($"new-{name}@example.test")))
   End Sub
 
   ''' <summary>The temporary password in a login mail (its body base64-encoded HTML).</summary>

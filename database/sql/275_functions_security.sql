@@ -4,7 +4,8 @@
 -- login) and waits for its email, which the security job (596, queued here) sends from DBUser.TemporaryPassword,
 -- as for an admin's password reset; a new user of a role with web access is instead not verified, with a validation
 -- code, and that job mails it the verification link (396). A change of Active or User Role queues that job too, which keeps the
--- login's role memberships in step. Messages starting with '*' are the screen's validation messages.
+-- login's role memberships in step; a web user whose address changes is not verified again, with a new code, and is mailed
+-- the link for the new address as Resend Verification Email does (396). Messages starting with '*' are the screen's validation messages.
 
 CREATE FUNCTION dbo.usp_Permissions_SaveDBUser(INOUT DBUserID integer DEFAULT NULL, DisplayName text DEFAULT NULL,
         EmailAddress text DEFAULT NULL, IsActive boolean DEFAULT true, OfficePhone text DEFAULT NULL,
@@ -48,6 +49,13 @@ BEGIN
                    AND (u.IsActive IS DISTINCT FROM coalesce(usp_Permissions_SaveDBUser.IsActive, true)
                         OR u.UserRoleID IS DISTINCT FROM usp_Permissions_SaveDBUser.UserRoleID)) THEN
             PERFORM dbo.usp_System_ProcessDBSchedule_Immediate(596);
+        END IF;
+        IF EXISTS (SELECT 1 FROM dbo.DBUser u JOIN dbo.DBUserRole r ON r.UserRoleID = usp_Permissions_SaveDBUser.UserRoleID
+                   WHERE u.DBUserID = usp_Permissions_SaveDBUser.DBUserID AND r.IsWebUser
+                   AND u.EmailAddress IS DISTINCT FROM usp_Permissions_SaveDBUser.EmailAddress) THEN
+            UPDATE dbo.DBUser AS u SET IsNotVerified = true, IsEmailAddressChanged = true, ValidationCode = md5(random()::text)
+            WHERE u.DBUserID = usp_Permissions_SaveDBUser.DBUserID;
+            PERFORM dbo.usp_Permissions_ProcessDBUser_VerifyRequest(DBUserID);
         END IF;
         UPDATE dbo.DBUser AS u SET DisplayName = usp_Permissions_SaveDBUser.DisplayName,
             UserInitials = usp_Permissions_SaveDBUser.UserInitials, EmailAddress = usp_Permissions_SaveDBUser.EmailAddress,
