@@ -278,6 +278,36 @@ Public Class SchedulerTests
   End Sub
 
   ''' <summary>
+  ''' A load dispatched and an asset destroyed after the last Asset Events report (jobs 788 and 789) are in the next
+  ''' report, and in none after it.
+  ''' </summary>
+  <Fact>
+  Public Sub AssetEventsReportListsTodaysDispatchAndDestructionInTheNextReportOnly()
+    Dim suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim dal = OpenDataLayer()
+    Dim report = Function()
+                   Dim since = DateTime.UtcNow
+                   For Each job In {DBScheduleJobDef.ExecProcAssetEventRefresh, DBScheduleJobDef.CustomAssetEventReportGenerator}
+                     Dim result = JobManager.Execute(Nothing, job, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                     Assert.False(result.IsCriticalError, result.ResultText())
+                   Next
+                   Return Directory.GetFiles(Path.Combine(_sftp.Dir, "files"), "Asset Events Report - *.csv", SearchOption.AllDirectories).Where(Function(f) File.GetLastWriteTimeUtc(f) >= since) _
+                     .SelectMany(Function(f) File.ReadAllLines(f)).Where(Function(r) r.Contains(suffix)).ToList()
+                 End Function
+    report() ' the last report, whose end starts the next one's period
+    Dim loadID = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDE", Nothing, False).ReturnValue)
+    Scalar("INSERT INTO dbo.SalesOrderLine (AssetSerialNo, CheckedInDate, DispatchApprovedStatusID, DispatchLoadID) VALUES (@p0, current_date, 3, @p1)", "EVD" & suffix, loadID) ' picked onto the load
+    Dim destroyed = CInt(Scalar("INSERT INTO dbo.SalesOrderLine (AssetSerialNo, CheckedInDate, IsDestructionApproved) VALUES (@p0, current_date, true) RETURNING SalesOrderLineID", "EVX" & suffix))
+    Assert.True(dal.DispatchLoad_Dispatch.Execute(loadID).Success)
+    Assert.True(dal.SalesOrderLine_Destroy.Execute(destroyed, False, Nothing, False, Nothing, Nothing).Success)
+
+    Dim events = report()
+    Assert.Contains("Dispatched", events.Single(Function(r) r.Contains("EVD" & suffix)))
+    Assert.Contains("Destroyed", events.Single(Function(r) r.Contains("EVX" & suffix)))
+    Assert.Empty(report())
+  End Sub
+
+  ''' <summary>
   ''' SecurityRefresh (596) on PostgreSQL roles, run by the scheduler stand-in under its own login: a user with no
   ''' login gets one, joins its role's SQL role and is e-mailed a temporary password that logs in; an inactive
   ''' user's login is no longer a user of the database, and its log-in is refused as inactive.

@@ -238,7 +238,7 @@ $$;
 CREATE FUNCTION dbo.SalesOrderLine_MarkDestroyed(SalesOrderLineIDs integer[], DestroyedDate date)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
-    UPDATE dbo.salesorderline l SET isdestroyed = true, destroyeddate = $2, assetstatusid = 6,
+    UPDATE dbo.salesorderline l SET isdestroyed = true, destroyeddate = $2, destroyeddatetime = localtimestamp, assetstatusid = 6,
         destroyedtext = to_char($2, 'DD/MM/YYYY'), isinstock = false
     WHERE l.salesorderlineid = ANY ($1);
     UPDATE dbo.asset a SET assetstatusid = 6, isdestroyed = true, isinstock = false
@@ -313,7 +313,7 @@ BEGIN
         IF l.destructioncertificateid IS NOT NULL THEN
             RAISE EXCEPTION '*The asset % is on a certificate of destruction', l.assetserialno;
         END IF;
-        UPDATE dbo.salesorderline x SET isdestroyed = false, destroyeddate = NULL, destroyedtext = NULL, assetstatusid = 18, isinstock = true
+        UPDATE dbo.salesorderline x SET isdestroyed = false, destroyeddate = NULL, destroyeddatetime = NULL, destroyedtext = NULL, assetstatusid = 18, isinstock = true
         WHERE x.salesorderlineid = $1;
         UPDATE dbo.asset a SET assetstatusid = 18, isdestroyed = false, isinstock = true WHERE a.assetid = l.assetid;
         RETURN;

@@ -361,7 +361,7 @@ BEGIN
     IF cardinality(v_ids) = 0 THEN
         RAISE EXCEPTION '*The dispatch load has no picked assets to dispatch';
     END IF;
-    UPDATE dbo.salesorderline l SET dispatchapprovedstatusid = 4, dispatcheddate = v_date, dispatchloadid = $1,
+    UPDATE dbo.salesorderline l SET dispatchapprovedstatusid = 4, dispatcheddate = v_date, dispatcheddatetime = localtimestamp, dispatchloadid = $1,
         dispatchedtext = to_char(v_date, 'DD/MM/YYYY'), assetstatusid = 7, isinstock = false
     WHERE l.salesorderlineid = ANY (v_ids);
     UPDATE dbo.asset a SET assetstatusid = 7, isinstock = false

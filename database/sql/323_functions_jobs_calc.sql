@@ -125,7 +125,9 @@ RETURNS SETOF dbo.CalcStockLocation LANGUAGE sql STABLE AS $$
     ORDER BY t.StockLocationName
 $$;
 
--- Silos/AssetEvent_Refresh (job 788): the asset events of the order lines: checked in, dispatched, destroyed.
+-- Silos/AssetEvent_Refresh (job 788): the asset events of the order lines: checked in, dispatched, destroyed, each at
+-- the time it was made (the dispatch, 252, and the destruction, 251, stamp the line).
+ALTER TABLE dbo.SalesOrderLine ADD COLUMN IF NOT EXISTS DispatchedDateTime timestamp, ADD COLUMN IF NOT EXISTS DestroyedDateTime timestamp;
 CREATE FUNCTION dbo.usp_ProcessAssetEvent_Refresh()
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE n integer;
@@ -148,7 +150,8 @@ BEGIN
                 (SELECT a.ModelGroupID FROM dbo.Asset a WHERE a.AssetID = l.AssetID))) -- its model group, as the In Stock Asset rows
     FROM dbo.SalesOrderLine l
     CROSS JOIN LATERAL (VALUES ('Checked In', coalesce(l.CheckedInDateTime, l.CheckedInDate::timestamp)),
-                               ('Dispatched', l.DispatchedDate::timestamp), ('Destroyed', l.DestroyedDate::timestamp)) AS e(typename, at)
+                               ('Dispatched', coalesce(l.DispatchedDateTime, l.DispatchedDate::timestamp)),
+                               ('Destroyed', coalesce(l.DestroyedDateTime, l.DestroyedDate::timestamp))) AS e(typename, at)
     WHERE e.at IS NOT NULL
     ORDER BY e.at, l.SalesOrderLineID;
     GET DIAGNOSTICS n = ROW_COUNT;
