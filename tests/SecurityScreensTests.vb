@@ -507,6 +507,27 @@ Public Class SecurityScreensTests
     Assert.True(CBool(RunSql(_db, "SELECT IsExcludeFromStorageInvoicing FROM dbo.StockLocation WHERE StockLocationName = @p0", name)))
   End Sub
 
+  ''' <summary>Tools → User Options opens on the logged-in user's stored options; a Save of one tick keeps the stored location.</summary>
+  <Fact>
+  Public Sub UserOptionsShowsTheUsersStoredLocationAndASaveOfOneTickKeepsIt()
+    Dim userID = WFSV.CurrentUser.UserID
+    Dim locationID = APSV.DataLayer.Location.Get(Nothing).Data.Rows(0).Field(Of Integer)(GALROREN.Common.DAL.Silos.Location.Fields.LOCATIONID)
+    Assert.True(APSV.DataLayer.DBUser_Options.Save(userID, False, False, locationID).Success)
+    Dim fields = OpenDialog(Of GALROREN.Main.Screens.DBUser_Options.Editor.Fields)(Sub() OpenMenuItem("DBUser_Options_Editor"))
+    Dim dialog = App.MainForm.CurrentDialog
+    Assert.Equal(Of Object)(locationID, OnUI(dialog, Function() fields.DefaultLocationIDComboBox.SelectedValue))
+    OnUI(dialog, Function()
+                   fields.IsAutoCollapseLeftMenuCheckBox.IsChecked = True
+                   Return True
+                 End Function)
+    Press(dialog, fields.MainSaveButton)
+    Assert.Equal(Of Object)(locationID, RunSql(_db, "SELECT DefaultLocationID FROM dbo.DBUser WHERE DBUserID = @p0", userID))
+    ' The user's options back as the other tests' window had them.
+    Assert.True(APSV.DataLayer.DBUser_Options.Save(userID, False, False, Nothing).Success)
+    FilterAutoPopulateHelper.LocationID = Nothing
+    WFSV.IsAutoCollapseLeftMenu = False
+  End Sub
+
   ''' <summary>The six digits an authenticator app shows for the secret at a 30-second step (RFC 6238).</summary>
   Private Shared Function Totp(secret As String, timeStep As Long) As String
     Dim counter = BitConverter.GetBytes(timeStep)

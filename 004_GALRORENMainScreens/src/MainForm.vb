@@ -247,6 +247,8 @@ Public Class MainForm
                 RefreshScreen()
             Case "RedrawNextView"
                 ExpireNextView()
+            Case "DBUser_Options_Editor"
+                OpenUserOptions()
             Case Else
                 OpenMenuScreen(e.MenuItem)
         End Select
@@ -276,6 +278,13 @@ Public Class MainForm
         Else
             OpenScreen(configurationType, spawnParameters, True)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' User Options edits the logged-in user's own options.
+    ''' </summary>
+    Private Sub OpenUserOptions()
+        OpenDialog(GetType(DBUser_Options.Editor.Configuration), New DBUser_Options.Editor.SpawnParameters With {.DBUserID = WFSV.CurrentUser.UserID})
     End Sub
 
     ''' <summary>
