@@ -652,6 +652,28 @@ Public Class AssetFlowScreensTests
     Ui.WaitUntil(Function() Not IsDBNull(Scalar(_db, "SELECT ServiceContractID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", line.ReturnValue)), "the ticked line's contract")
   End Sub
 
+  ''' <summary>A manufacturer saved in Asset Details is its order line's too, so Asset Destruction's list shows it.</summary>
+  <Fact>
+  Public Sub ManufacturerSavedInAssetDetailsIsShownInTheDestructionList()
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim maker = _dal.Manufacturer.Save(Nothing, "AFS maker " & tag, Nothing, Nothing, Nothing)
+    Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Dim cage = "C" & _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1).ReturnValue
+    Dim line = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.ReturnValue, AssetSerialNo:="AFS-MF-" & tag, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1")
+    Assert.True(line.Success, line.ExtendedErrorMessage)
+    Dim assetID = CInt(Scalar(_db, "SELECT AssetID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", line.ReturnValue))
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.Asset.Details.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.Asset.Details.Configuration),
+                           New GALROREN.Main.Screens.Asset.Details.SpawnParameters With {.AssetID = assetID}, False))
+    Ui.OnUI(_form, Function()
+                     fields.ManufacturerIDComboBox.SelectedValue = maker.ReturnValue
+                     Return True
+                   End Function)
+    _form.BeginInvoke(New Action(Sub() fields.MainSaveButton.ButtonControl.PerformClick()))
+    Ui.OnUI(_form, Function() True) ' after the click
+    Assert.Equal("AFS maker " & tag, _dal.SalesOrderLine_OperativeDestructionList.Get(cage).Data.Rows(0).Field(Of String)(Silos.SalesOrderLine_OperativeDestructionList.Fields.MANUFACTURERNAME))
+  End Sub
+
   ''' <summary>Add Stock Cage takes its consignment client and tick boxes; ticking Internal Use Only locks the asset type.</summary>
   <Fact>
   Public Sub AddStockCageTakesItsClientAndTickBoxes()

@@ -59,18 +59,6 @@ END $$;
 -- ----------------------------------------------------------------------------------------------------
 
 -- Silos/Asset
-CREATE FUNCTION dbo."usp_saveasset"(INOUT "assetid" integer DEFAULT NULL, "assetmodelid" integer DEFAULT NULL, "manufactureyear" integer DEFAULT NULL, "moduleserialno" text DEFAULT NULL, "manufacturerserialno" text DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "badgeclientid" integer DEFAULT NULL, "labelclientid" integer DEFAULT NULL)
-LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    IF $1 IS NULL OR $1 = 0 THEN
-        INSERT INTO dbo."asset" AS t ("assetmodelid", "manufactureyear", "moduleserialno", "manufacturerserialno", "manufacturerid", "badgeclientid", "labelclientid") VALUES ($2, $3, $4, $5, $6, $7, $8) RETURNING t."assetid" INTO "usp_saveasset"."assetid";
-    ELSE
-        UPDATE dbo."asset" AS t SET "assetmodelid" = $2, "manufactureyear" = $3, "moduleserialno" = $4, "manufacturerserialno" = $5, "manufacturerid" = $6, "badgeclientid" = $7, "labelclientid" = $8 WHERE t."assetid" = $1;
-    END IF;
-END $$;
-
--- Silos/Asset
 CREATE FUNCTION dbo."usp_deleteasset"("assetid" integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 #variable_conflict use_column

@@ -155,6 +155,24 @@ BEGIN
     PERFORM dbo.usp_ProcessSalesOrderLine_CalcTotals(assetid => $1);
 END $$;
 
+-- Asset Details' Save: the asset's line takes what it shares with the asset (the screen then recounts the line).
+CREATE FUNCTION dbo.usp_SaveAsset(INOUT assetid integer DEFAULT NULL, assetmodelid integer DEFAULT NULL, manufactureyear integer DEFAULT NULL,
+        moduleserialno text DEFAULT NULL, manufacturerserialno text DEFAULT NULL, manufacturerid integer DEFAULT NULL,
+        badgeclientid integer DEFAULT NULL, labelclientid integer DEFAULT NULL)
+LANGUAGE plpgsql AS $$
+BEGIN
+    IF coalesce($1, 0) = 0 THEN
+        INSERT INTO dbo.asset AS a (assetmodelid, manufactureyear, moduleserialno, manufacturerserialno, manufacturerid, badgeclientid, labelclientid)
+        VALUES ($2, $3, $4, $5, $6, $7, $8) RETURNING a.assetid INTO usp_SaveAsset.assetid;
+    ELSE
+        UPDATE dbo.asset a SET assetmodelid = $2, manufactureyear = $3, moduleserialno = $4, manufacturerserialno = $5,
+            manufacturerid = $6, badgeclientid = $7, labelclientid = $8 WHERE a.assetid = $1;
+    END IF;
+    UPDATE dbo.salesorderline x SET assetmodelid = $2, manufactureyear = $3, moduleserialno = $4, manufacturerserialno = $5,
+        manufacturerid = $6, badgeclientid = $7, labelclientid = $8 FROM dbo.asset a
+    WHERE a.assetid = usp_SaveAsset.assetid AND x.salesorderlineid = a.salesorderlineid;
+END $$;
+
 -- Storage of an asset (its line) or of every asset in a cage starts (Add) or ends (End) today; the count
 -- of assets it changed comes back.
 CREATE FUNCTION dbo.usp_ProcessAssetStorage_Add(salesorderlineid integer DEFAULT NULL, INOUT assetcount integer DEFAULT NULL,
