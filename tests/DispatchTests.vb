@@ -442,7 +442,7 @@ Public Class HiddenTabTests
 
 End Class
 
-''' <summary>Asset Destruction (Dispatch menu), Certificate of Destruction and Add Dispatch Pallets to Dispatch Load in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
+''' <summary>Asset Destruction (Dispatch menu), Certificate of Destruction, Dispatch Approval and Add Dispatch Pallets to Dispatch Load in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
 <Collection("database")>
 Public Class AssetDestructionScreenTests
   Implements IClassFixture(Of LoggedInWindow)
@@ -505,6 +505,33 @@ Public Class AssetDestructionScreenTests
     Scalar(_db, "SELECT dbo.usp_SaveDestructionCertificate_FileRef(7, 8, @p0)", id)
     Ui.OpenScreen(Of GALROREN.Main.Screens.DestructionCertificate.Details.Fields)(_form, open)
     Assert.Equal(("Signed", CType(8, Integer?)), shown())
+  End Sub
+
+  ''' <summary>Dispatch Approval opened by a dispatch order's asset type row (Edit &gt;&gt;) lists only the order's client's assets, and so does Filter.</summary>
+  <Fact>
+  Public Sub DispatchApprovalFromAnOrdersAssetTypeRowListsOnlyTheOrdersClient()
+    Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
+    Dim mine = NewOrder(_db, "Approval own " & Guid.NewGuid().ToString("N").Substring(0, 6)), other = NewOrder(_db, "Approval other " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Scalar(_db, "INSERT INTO dbo.ServiceContract (ServiceContractName, ClientID, AssetTypeID, IsActive, IsConfirmed) VALUES ('Approval', @p0, 1, true, true)", mine.ClientID) ' the client the filter offers
+    Dim cage = NewCage(_db)
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=mine.SalesOrderID, AssetSerialNo:="DAM-" & mine.SalesOrderID, AssetTypeID:=1, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
+    Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=other.SalesOrderID, AssetSerialNo:="DAX-" & other.SalesOrderID, AssetTypeID:=1, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
+    Dim dispatchOrderId = CInt(dal.DispatchOrder.Save("PO-1", mine.ClientID, Nothing, 1, mine.ClientID, Nothing, Nothing, False, 1, False, Nothing).ReturnValue)
+    Assert.True(dal.DispatchOrderAssetType.Save(Nothing, 1, Nothing, dispatchOrderId, 5).Success)
+    Dim order = Ui.OpenScreen(Of GALROREN.Main.Screens.DispatchOrder.Details.Fields)(_form,
+                  Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.DispatchOrder.Details.Configuration), New GALROREN.Main.Screens.DispatchOrder.Details.SpawnParameters With {.DispatchOrderID = dispatchOrderId}, False))
+    Dim view = Ui.OnUI(_form, Function() Ui.Descendants(order.DispatchOrderAssetTypeGrid).OfType(Of System.Windows.Forms.DataGridView)().First())
+    Ui.WaitUntil(Function() Ui.OnUI(Of Boolean)(_form, Function() view.Rows.Count = 1), "the order's asset type row")
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.SalesOrderLine_DispatchApproval.Details.Fields)(_form, Sub()
+                   GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellEventArgs(view.Columns("DISPATCHORDERASSETTYPEGRID_EDITSALESORDERLINE_DISPATCHAPPROVALBUTTON").Index, 0)})
+                 End Sub)
+    Dim clients = Function() Ui.OnUI(_form, Function() fields.SalesOrderLine_DispatchApprovalGrid.Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)(GALROREN.Common.DAL.Silos.SalesOrderLine_DispatchApprovalList.Fields.CONSIGNMENTCLIENTID)).Distinct().ToList())
+    Assert.Equal({mine.ClientID}, clients())
+    Ui.OnUI(_form, Function()
+                     fields.FilterPanelFilterButton.ButtonControl.PerformClick()
+                     Return True
+                   End Function)
+    Assert.Equal({mine.ClientID}, clients())
   End Sub
 
   ''' <summary>Add Dispatch Pallets to Dispatch Load: a closed pallet's Selected? takes the tick, and Assign puts the ticked pallet on the load;

@@ -336,6 +336,8 @@ Namespace SalesOrderLine_DispatchApproval.Details
                 If Not _cfg.IsInitialised AndAlso _cfg.SpawnParameters.HasSpawnCallValue Then
                     .OwnerClientIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.OwnerClientID
                 End If
+                ' The order's clients go into the filters before the grid loads, not only after it.
+                _cfg.CustomMethods.PostRefresh()
 
                 FILTER_PANEL_DATA.AssetTypeID_CACHEITEM = APSV.DataLayer.AssetType_SimpleList.Get(Nothing, Nothing)
                 If Not FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Success Then Throw New ScreenDataException(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM)
