@@ -803,4 +803,27 @@ Public Class OrdersScreenTests
     Assert.Equal({False, False, True, False}, lit)
   End Sub
 
+  ''' <summary>Contact editor: a Title typed over with text that matches no title is emptied as the box is left, which lights
+  ''' Save, and Save stores the contact with no title.</summary>
+  <Fact>
+  Public Sub ContactTitleLeftWithTextOfNoTitleIsEmptiedAndSavedAsNone()
+    Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
+    Dim client = NewOrder(_db, "Title client " & Guid.NewGuid().ToString("N").Substring(0, 8)).ClientID
+    Dim title = CInt(dal.Title.Save(Nothing, "Ms " & client).ReturnValue)
+    Dim contact = CInt(dal.Contact.Save(Nothing, client, Nothing, Nothing, "tia@example.com", Nothing, "Tia", True, False, "Title", Nothing, Nothing, Nothing, Nothing, title, False, False, False, False, False, False, False).ReturnValue)
+    Dim dialog = Ui.OpenDialog(Of GALROREN.Main.Screens.Contact.Editor.Fields)(_form, Sub() RalnoRo.WinForms.Base.App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.Contact.Editor.Configuration), New GALROREN.Main.Screens.Contact.Editor.SpawnParameters With {.ContactID = contact}))
+    Dim f = CType(CObj(dialog.Configuration.Fields), GALROREN.Main.Screens.Contact.Editor.Fields)
+    Dim box = Ui.OnUI(dialog, Function() Ui.Descendants(f.TitleIDComboBox).OfType(Of System.Windows.Forms.ComboBox)().First())
+    Ui.WaitUntil(Function() Ui.OnUI(dialog, Function() f.TitleIDComboBox.SelectedValue = title AndAlso box.Focus()), "the contact's title in the focused box")
+    Assert.True(Ui.OnUI(dialog, Function()
+                                  For Each key In "ZZ-999" ' typed over the title (WM_CHAR), then the box is left (Tab)
+                                    GetType(System.Windows.Forms.Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {System.Windows.Forms.Message.Create(box.Handle, &H102, New IntPtr(AscW(key)), IntPtr.Zero)})
+                                  Next
+                                  GetType(System.Windows.Forms.Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+                                  Return box.Text = "" AndAlso CType(f.MainSaveButton.ButtonControl, System.Windows.Forms.Control).Enabled
+                                End Function), "Title emptied and Save lit")
+    dialog.BeginInvoke(New Action(Sub() f.MainSaveButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() IsDBNull(Scalar(_db, "SELECT TitleID FROM dbo.Contact WHERE ContactID = @p0", contact)), "the contact saved with no title")
+  End Sub
+
 End Class

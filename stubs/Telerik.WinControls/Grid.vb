@@ -583,6 +583,8 @@ Namespace Telerik.WinControls.UI
         Public Event SelectedValueChanged As EventHandler
         Public Event SelectedIndexChanged As EventHandler
         Private _isClearing As Boolean
+        ' The index last raised as a change: Mono drops its own index, raising nothing, as a key is typed in the box.
+        Private _raisedIndex As Integer = -1
 
         Public Sub New()
             Controls.Add(ComboControl)
@@ -593,16 +595,16 @@ Namespace Telerik.WinControls.UI
             AddHandler ComboControl.KeyDown, Sub(s, e) OnKeyDown(e)
             AddHandler ComboControl.PreviewKeyDown, Sub(s, e) OnPreviewKeyDown(e)
             AddHandler ComboControl.Leave, Sub(s, e)
-                                               ' Text that matches no item clears the selection.
+                                               ' Text that matches no item clears the selection, as one change.
                                                If ComboControl.SelectedIndex < 0 OrElse ComboControl.Text <> ComboControl.GetItemText(ComboControl.SelectedItem) Then
-                                                   Dim found = ComboControl.FindStringExact(ComboControl.Text)
-                                                   ComboControl.SelectedIndex = found
+                                                   SelectedIndex = ComboControl.FindStringExact(ComboControl.Text)
                                                End If
                                            End Sub
             AddHandler ComboControl.MouseClick, Sub(s, e) OnClick(e)
         End Sub
 
         Private Sub RaiseSelectionChanged(e As EventArgs)
+            _raisedIndex = ComboControl.SelectedIndex
             RaiseEvent SelectedIndexChanged(Me, e)
             RaiseEvent SelectedValueChanged(Me, e)
         End Sub
@@ -659,7 +661,7 @@ Namespace Telerik.WinControls.UI
                 ' Mono moves a bound list's position to -1, which it takes as 0, and so selects the first item again;
                 ' the position now at 0 stays there when the choice is cleared a second time. One change is raised.
                 ' A cleared choice shows no text, also in a list bound anew (where Mono keeps the old list's text).
-                Dim wasSelected = ComboControl.SelectedIndex >= 0
+                Dim wasSelected = ComboControl.SelectedIndex >= 0 OrElse _raisedIndex >= 0
                 _isClearing = True
                 Try
                     ComboControl.SelectedIndex = -1
