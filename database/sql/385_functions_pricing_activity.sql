@@ -134,7 +134,7 @@ BEGIN
     ELSE
         UPDATE dbo.clientinvoicequery t SET querynotes = $5, querybytext = $6, queryclosednotes = $4 WHERE t.clientinvoicequeryid = $2;
     END IF;
-    UPDATE dbo.clientinvoicequery t SET queryclosedbyuid = $3, queryclosednotes = $4, isclosed = true,
+    UPDATE dbo.clientinvoicequery t SET queryclosedbyuid = $3, isclosed = true,
         querycloseddatetime = coalesce(t.querycloseddatetime, localtimestamp),
         queryclosedbyuserdisplayname = (SELECT u.displayname FROM dbo.dbuser u WHERE u.dbuserid = $3)
     WHERE t.clientinvoicequeryid = usp_SaveClientInvoiceQuery.ClientInvoiceQueryID AND $3 IS NOT NULL;
