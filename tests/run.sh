@@ -33,6 +33,7 @@ for c in $classes; do
     read -r t e f s <<<"${total:-0 1 0 0}"
     [ "$rc" -eq 0 ] && [ "$t" -gt 0 ] && [ "$e" -eq 0 ] && [ "$f" -eq 0 ] && break
     echo "Tests.$c: run $try failed (exit $rc)"
+    grep -A2 "\[FAIL\]" "$log" | head -30
   done
   if [ "$rc" -ne 0 ] || [ "$t" -eq 0 ] || [ "$e" -ne 0 ] || [ "$f" -ne 0 ]; then
     cat "$log"; ok=0; f=$((f + e)); [ "$f" -eq 0 ] && f=1; [ "$t" -lt "$f" ] && t=$f
