@@ -3,7 +3,9 @@
 # no display), each test class in a process of its own, and ends with the line 'N passed, N failed'.
 set -uo pipefail
 cd "$(dirname "$0")/.."
-[ -z "${DISPLAY:-}" ] && exec xvfb-run -a bash tests/run.sh "$@"
+# one Xvfb for every class, kept from resetting when a class's process, its last client, ends (a process
+# started meanwhile has been seen to find no display)
+[ -z "${DISPLAY:-}" ] && exec xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" bash tests/run.sh "$@"
 export MONO_IOMAP=all
 # the program writes dates as dd/MM/yyyy and reads them back in the current culture
 export LANG=en_GB.UTF-8
