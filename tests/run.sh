@@ -21,6 +21,7 @@ for c in $classes; do
   # commit's suite too), and the runner's unload of the tests' AppDomain to hang after the last test: a class
   # whose run fails is run again, twice at most; a run is ended (its threads' stacks printed first) after four
   # minutes, or half a minute after its last test
+  good=0
   for try in 1 2 3; do
     timeout -s QUIT -k 10 240 mono "$runner" tests/bin/Debug/net48/GALROREN.Tests.dll -noshadow -parallel none -class "Tests.$c" >"$log" 2>&1 &
     pid=$! finished=0
@@ -33,11 +34,11 @@ for c in $classes; do
     rc=$?
     total=$(sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$log" | tail -1)
     read -r t e f s <<<"${total:-0 1 0 0}"
-    [ "$rc" -eq 0 ] && [ "$t" -gt 0 ] && [ "$e" -eq 0 ] && [ "$f" -eq 0 ] && break
+    [ "$rc" -eq 0 ] && [ "$t" -gt 0 ] && [ "$e" -eq 0 ] && [ "$f" -eq 0 ] && { good=1; break; }
     echo "Tests.$c: run $try failed (exit $rc)"
     grep -A2 "\[FAIL\]" "$log" | head -30
   done
-  if [ "$rc" -ne 0 ] || [ "$t" -eq 0 ] || [ "$e" -ne 0 ] || [ "$f" -ne 0 ]; then
+  if [ "$good" -eq 0 ]; then
     cat "$log"; ok=0; f=$((f + e)); [ "$f" -eq 0 ] && f=1; [ "$t" -lt "$f" ] && t=$f
   else
     echo "Tests.$c: $t passed"
