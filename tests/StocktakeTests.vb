@@ -120,6 +120,22 @@ Public Class StocktakeTests
     Next
   End Sub
 
+  ''' <summary>Add to Re-Sort Stocktake (issue 88): a handling unit's cage comes with its assets Pending, so one scanned there is
+  ''' Expected and one left unscanned is Missing when the cage is completed.</summary>
+  <Fact>
+  Public Sub HandlingUnitsCageComesWithItsAssetsPending()
+    Dim serial = "HUS-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim unit = CInt(_dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, False, 1, Nothing).ReturnValue)
+    Dim cages = {CagedAsset(serial, "H" & unit), CagedAsset(serial & "-B", "H" & unit)}
+    Dim stocktake = CInt(_dal.StockTake.Save(1, Nothing, 6, Nothing).ReturnValue)
+    Assert.True(_dal.StocktakeStockLocation_HandlingUnit.Execute(unit, stocktake).Success) ' as the editor's Save
+    Dim lines = _dal.StocktakeStockLocation_StockLocationList.Get(stocktake).Data.AsEnumerable().OrderBy(Function(r) r.Field(Of Integer)(Silos.StocktakeStockLocation_StockLocationList.Fields.STOCKLOCATIONID)).Select(Function(r) r.Field(Of Integer)(Silos.StocktakeStockLocation_StockLocationList.Fields.STOCKTAKESTOCKLOCATIONID)).ToArray()
+    Assert.True(_dal.StocktakeAsset.Save(Nothing, Nothing, serial, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, lines(0), Nothing, Nothing, Nothing, Nothing, Nothing).Success)
+    Assert.True(_dal.StocktakeStockLocation_Complete.Execute(lines(1), 4).Success)
+    _dal.ExpireAllCache()
+    Assert.Equal({"Expected", "Missing"}, cages.Select(Function(c) _dal.StocktakeAsset_FullList.Get(False, False, Nothing, stocktake, Nothing, c).Data.Rows(0).Field(Of String)(Silos.StocktakeAsset_FullList.Fields.STOCKTAKEITEMSTATUSNAME)))
+  End Sub
+
   ''' <summary>A stocktake by warehouse stock location is offered its location's places (its Warehouse Stock Locations grid's choices);
   ''' Add Stock Item shows a known item's status before Save, and a cage scanned in its handling unit (the unit scanned first,
   ''' so it is the parent) is Expected, as the completion counts it.</summary>
