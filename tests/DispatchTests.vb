@@ -280,11 +280,12 @@ Public Class DispatchTests
 
   ''' <summary>
   ''' Picking by the pick dialog: the scanned asset of an order made available to pick goes on a new dispatch pallet
-  ''' (a pallet or layer that does not exist is refused), which, closed, is offered to a dispatch load; put on the load
-  ''' and dispatched, the asset is Dispatched, the load shows it and the pallet is Dispatched, while the order's asset on
-  ''' another pallet stays picked (the order is not completed). An open pallet is not offered to a load. Dispatch Loads
-  ''' lists the load by its status with its pallets and dispatch-to client and address. Assign All puts the other closed
-  ''' pallet, not only its assets, on a second load (Dispatch Loads counts it).
+  ''' (a pallet or layer that does not exist is refused), which, closed, is offered to a dispatch load; taken off the load
+  ''' again, the load drops its order but not one added by hand and is Open; put on the load and dispatched, the asset is
+  ''' Dispatched, the load shows it and the pallet is Dispatched, while the order's asset on another pallet stays picked
+  ''' (the order is not completed). An open pallet is not offered to a load. Dispatch Loads lists the load by its status
+  ''' with its pallets and dispatch-to client and address. Assign All puts the other closed pallet, not only its assets,
+  ''' on a second load (Dispatch Loads counts it).
   ''' </summary>
   <Fact>
   Public Sub PickedPalletIsLoadedOnceClosedAndDispatched()
@@ -340,9 +341,15 @@ Public Class DispatchTests
     Dim load = dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDE", Nothing, False)
     Assert.True(load.Success, load.ErrorMessage)
     Dim loadId = CInt(load.ReturnValue)
-    ' Dispatch Pallet Details' Dispatch Load box and Save put the pallet's assets on the load; X on the load's pallet takes them off.
+    ' Dispatch Pallet Details' Dispatch Load box and Save put the pallet's assets on the load; X on the load's pallet takes them
+    ' off, and the load is Open again with only the order added to it by hand.
+    Dim handOrder = NewDispatchOrder(dal, order.ClientID)
+    Assert.True(dal.DispatchLoadOrder.Save(loadId, Nothing, handOrder, Nothing).Success)
     Assert.True(dal.StockLocation_DispatchPallet.Save(True, Nothing, palletId, loadId).Success)
     Assert.True(dal.StockLocation_AssignDispatchPalletDispatchLoadID.Execute(loadId, palletId, True).Success)
+    dal.ExpireAllCache()
+    Assert.Equal({handOrder}, dal.DispatchLoadOrder.Get(loadId).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("DispatchOrderID")))
+    Assert.Equal("Open", dal.DispatchLoad.Get(loadId).Data.Rows(0).Field(Of String)("DispatchLoadStatusName"))
     Assert.True(dal.StockLocation_DispatchPallet.Save(True, Nothing, palletId, loadId).Success)
     Assert.True(dal.DispatchLoad_Dispatch.Execute(loadId).Success)
     dal.ExpireAllCache()

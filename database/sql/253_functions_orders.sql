@@ -111,9 +111,19 @@ END $$;
 
 -- Putting picked assets on a dispatch load (On Load, 3) or taking them off it (back to On Pallet, 2): the assets
 -- of one dispatch pallet, or every picked asset of the filters' orders and pallets; their pallets go on the load too.
+-- A load the assets leave drops their orders with no asset left on it, and is Open again with no asset left on it.
 CREATE FUNCTION dbo.SalesOrderLine_SetDispatchLoad(SalesOrderLineIDs integer[], DispatchLoadID integer)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
+    DELETE FROM dbo.dispatchloadorder lo USING dbo.salesorderline l
+    WHERE l.salesorderlineid = ANY ($1) AND lo.dispatchloadid = l.dispatchloadid AND lo.dispatchorderid = l.dispatchorderid
+      AND lo.dispatchloadid IS DISTINCT FROM $2 AND NOT EXISTS (SELECT 1 FROM dbo.salesorderline x
+          WHERE x.dispatchloadid = lo.dispatchloadid AND x.dispatchorderid = lo.dispatchorderid AND x.salesorderlineid <> ALL ($1));
+    UPDATE dbo.dispatchload dl SET filterdispatchloadstatusid = 1,
+        dispatchloadstatusname = (SELECT s.dispatchloadstatusname FROM dbo.dispatchloadstatus s WHERE s.dispatchloadstatusid = 1)
+    WHERE dl.dispatchloadid IN (SELECT l.dispatchloadid FROM dbo.salesorderline l WHERE l.salesorderlineid = ANY ($1))
+      AND dl.dispatchloadid IS DISTINCT FROM $2 AND dl.filterdispatchloadstatusid = 2
+      AND NOT EXISTS (SELECT 1 FROM dbo.salesorderline x WHERE x.dispatchloadid = dl.dispatchloadid AND x.salesorderlineid <> ALL ($1));
     UPDATE dbo.salesorderline l SET dispatchloadid = $2, dispatchapprovedstatusid = CASE WHEN $2 IS NULL THEN 2 ELSE 3 END
     WHERE l.salesorderlineid = ANY ($1);
     INSERT INTO dbo.dispatchloadorder (dispatchloadid, dispatchorderid)
