@@ -225,6 +225,32 @@ Public Class ConveyorTests
     Assert.Equal(dispatchOrder, _dal.ConveyorOutput_ByStockCageStockLocationID.Get(cageId).Data.AsEnumerable().Single().Field(Of Integer)("DispatchOrderID"))
   End Sub
 
+  ''' <summary>Conveyor Settings' Save stores the mode as the screen sends it: an emptied mode, with the Check In pallet the
+  ''' screen empties with it, is stored as none, and the screen reopened shows both empty.</summary>
+  <Fact>
+  Public Sub ConveyorSettingsStoresAnEmptiedMode()
+    Dim order = OrdersData.NewOrder(_db, "Mode client " & Guid.NewGuid().ToString("N"))
+    Dim pallet = "D" & CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, SalesOrderID, IsActive) VALUES (2, @p0, true) RETURNING StockLocationID", order.SalesOrderID))
+    Assert.True(_dal.Config_ConveyorModeID.Execute(Enums.ConveyorMode.CheckIn, pallet).Success)
+    Dim open = Function()
+                 Dim cfg As New Settings.Configuration()
+                 cfg.Initialise(New Settings.SpawnParameters())
+                 Dim binder As New Settings.DataBinder(cfg)
+                 binder.RefreshControls()
+                 Return (CType(CType(cfg, RalnoRo.WinForms.Base.Configuration).Fields, Settings.Fields), binder)
+               End Function
+    Dim screen = open()
+    Assert.Equal(pallet, screen.Item1.DeliveryPalletStockLocationNameTextBox.Value)
+    WFSV.IsSuppressEvents = True ' the boxes as the screen leaves them when the mode is emptied
+    screen.Item1.ConveyorModeIDComboBox.SelectedValue = Nothing
+    screen.Item1.DeliveryPalletStockLocationNameTextBox.Value = Nothing
+    WFSV.IsSuppressEvents = False
+    Assert.True(screen.Item2.Main_Save())
+    Assert.Equal(0L, CLng(RunSql(_db, "SELECT count(*) FROM dbo.Config WHERE ConveyorModeID IS NOT NULL OR DeliveryPalletStockLocationName IS NOT NULL")))
+    Dim reopened = open().Item1
+    Assert.Equal({Nothing, Nothing}, {CObj(reopened.ConveyorModeIDComboBox.SelectedValue), reopened.DeliveryPalletStockLocationNameTextBox.Value})
+  End Sub
+
   ''' <summary>Conveyor Settings' Owner Lanes grid saves a new owner's lane (its Save reads the row's state columns).</summary>
   <Fact>
   Public Sub OwnerLanesSavesAnOwnersLane()

@@ -92,7 +92,7 @@ BEGIN
     IF $3 IS NULL OR $3 = 0 THEN
         INSERT INTO dbo."config" AS t ("conveyormodeid", "deliverypalletstocklocationname", "dispatchpickdispatchorderid", "dispatchpickstockcagestocklocationid", "stocktakeresortstocktakestocklocationid", "postcheckinstocktakestocklocationid", "dispatchpalletresortstocktakestocklocationid") VALUES ($1, $2, $4, $5, $6, $7, $8) RETURNING t."configid" INTO "usp_processconfig_conveyormodeid"."configid";
     ELSE
-        UPDATE dbo."config" AS t SET "conveyormodeid" = coalesce($1, t."conveyormodeid"), "deliverypalletstocklocationname" = coalesce($2, t."deliverypalletstocklocationname"), "dispatchpickdispatchorderid" = coalesce($4, t."dispatchpickdispatchorderid"), "dispatchpickstockcagestocklocationid" = coalesce($5, t."dispatchpickstockcagestocklocationid"), "stocktakeresortstocktakestocklocationid" = coalesce($6, t."stocktakeresortstocktakestocklocationid"), "postcheckinstocktakestocklocationid" = coalesce($7, t."postcheckinstocktakestocklocationid"), "dispatchpalletresortstocktakestocklocationid" = coalesce($8, t."dispatchpalletresortstocktakestocklocationid") WHERE t."configid" = $3;
+        UPDATE dbo."config" AS t SET "conveyormodeid" = $1, "deliverypalletstocklocationname" = $2, "dispatchpickdispatchorderid" = $4, "dispatchpickstockcagestocklocationid" = $5, "stocktakeresortstocktakestocklocationid" = $6, "postcheckinstocktakestocklocationid" = $7, "dispatchpalletresortstocktakestocklocationid" = $8 WHERE t."configid" = $3;
     END IF;
 END $$;
 
