@@ -138,7 +138,9 @@ Public Class StocktakeTests
 
   ''' <summary>A stocktake by warehouse stock location is offered its location's places (its Warehouse Stock Locations grid's choices);
   ''' Add Stock Item shows a known item's status before Save, and a cage scanned in its handling unit (the unit scanned first,
-  ''' so it is the parent) is Expected, as the completion counts it.</summary>
+  ''' so it is the parent) is Expected, as the completion counts it. The cages of the place's units come on Pending In Pending HU,
+  ''' Pending once their unit is scanned, those of a unit scanned there from elsewhere Pending In Unexpected HU; completion with
+  ''' Yes makes them Missing, Missing In Missing HU and Missing From Unexpected HU, as Stocktake Details counts them.</summary>
   <Fact>
   Public Sub StockLocationStocktakeIsOfferedTheLocationsPlaces()
     Dim rack = "RACK-" & Guid.NewGuid().ToString("N").Substring(0, 6)
@@ -147,13 +149,14 @@ Public Class StocktakeTests
     Dim places = _dal.StockLocation_StockLocationList.Get(False, 1, Nothing, True, Nothing, Nothing).Data
     Assert.Contains(rack, places.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StockLocation_StockLocationList.Fields.STOCKLOCATIONNAME)))
 
-    Dim unit = "H" & _dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, True, 1, place).ReturnValue
-    Dim cage = "C" & _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1, ParentStockLocationName:=unit).ReturnValue
+    Dim units = New Integer?() {place, place, Nothing}.Select(Function(p) "H" & _dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, True, 1, p).ReturnValue).ToArray() ' the 3rd elsewhere
+    Dim newCage = Function(u As String) "C" & _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1, ParentStockLocationName:=u).ReturnValue
+    Dim unit = units(0), cage = newCage(unit), cages = {newCage(unit), newCage(units(1)), newCage(units(2))}
     Dim stocktake = CInt(_dal.StockTake.Save(1, Nothing, 1, Nothing).ReturnValue)
     Dim line = CInt(_dal.StocktakeStockLocation_StockLocation.Save(place, stocktake, Nothing).ReturnValue)
     Dim add = OpenDialog(Of StocktakeItem.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(StocktakeItem.Editor.Configuration), New StocktakeItem.Editor.SpawnParameters With {.StocktakeID = stocktake, .StocktakeStockLocationID = line}))
-    For Each item In {unit, cage} ' typed and the box left: its look-up, then Save
-      Assert.Equal("Expected", Ui.OnUI(_form, Function()
+    For Each item In {unit, cage, units(2)} ' typed and the box left: its look-up, then Save
+      Assert.Equal(If(item = units(2), "Unexpected", "Expected"), Ui.OnUI(_form, Function()
                                                 Dim box = add.StockLocationNameTextBox.Controls(0)
                                                 box.Focus()
                                                 box.Text = item
@@ -162,12 +165,20 @@ Public Class StocktakeTests
                                               End Function))
       Assert.Null(Press(add.MainSaveButton))
     Next
-    Assert.Equal(unit, add.ParentHandlingUnitStockLocationNameTextBox.Value)
+    Assert.Equal(units(2), add.ParentHandlingUnitStockLocationNameTextBox.Value)
     CloseDialog()
     _dal.ExpireAllCache()
     Dim counts = _dal.StocktakeStockLocation_StocktakeItemCount.Get(line).Data.Rows(0)
-    Assert.Equal({1, 1, 0}, {Silos.StocktakeStockLocation_StocktakeItemCount.Fields.EXPECTEDHANDLINGUNITCOUNT, Silos.StocktakeStockLocation_StocktakeItemCount.Fields.EXPECTEDSTOCKCAGECOUNT,
-                             Silos.StocktakeStockLocation_StocktakeItemCount.Fields.UNEXPECTEDSTOCKCAGECOUNT}.Select(Function(f) counts.Field(Of Integer)(f)))
+    Assert.Equal({1, 1, 0, 1, 1, 1, 1}, {Silos.StocktakeStockLocation_StocktakeItemCount.Fields.EXPECTEDHANDLINGUNITCOUNT, Silos.StocktakeStockLocation_StocktakeItemCount.Fields.EXPECTEDSTOCKCAGECOUNT,
+                             Silos.StocktakeStockLocation_StocktakeItemCount.Fields.UNEXPECTEDSTOCKCAGECOUNT, Silos.StocktakeStockLocation_StocktakeItemCount.Fields.PENDINGSTOCKCAGECOUNT,
+                             Silos.StocktakeStockLocation_StocktakeItemCount.Fields.PENDINGHANDLINGUNITCOUNT, Silos.StocktakeStockLocation_StocktakeItemCount.Fields.PENDINGINPENDINGHUCOUNT,
+                             Silos.StocktakeStockLocation_StocktakeItemCount.Fields.PENDINGINUNEXPECTEDHUCOUNT}.Select(Function(f) counts.Field(Of Integer)(f)))
+    Assert.True(_dal.StocktakeStockLocation_Complete.Execute(line, 4).Success) ' Complete Warehouse Stock, Yes
+    _dal.ExpireAllCache()
+    Dim items = _dal.StocktakeItem_FullList.Get(False, False, line, Nothing, Nothing, stocktake, False, False).Data.AsEnumerable()
+    Assert.Equal({"Missing", "Missing", "Missing In Missing HU", "Missing From Unexpected HU"}, {units(1)}.Concat(cages).Select(Function(c) items.Single(Function(r) r.Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKLOCATIONNAME) = c).Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKTAKEITEMSTATUSNAME)))
+    Dim details = _dal.StockTake.Get(stocktake).Data.Rows(0)
+    Assert.Equal("1 of 5", details.Field(Of String)(Silos.StockTake.Fields.MISSINGINMISSINGHUTEXT))
   End Sub
 
   ''' <summary>Stocktakes' filters: the ref typed, the stocktake dates and the status each narrow the list.</summary>

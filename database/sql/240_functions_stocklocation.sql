@@ -712,7 +712,7 @@ RETURNS SETOF dbo."usp_getstocklocation_stocktakesearch_row" LANGUAGE sql STABLE
            t."ishandlingunit",
            (SELECT x."trafficlightid" FROM dbo."stocktakeitemstatus" x WHERE x."stocktakeitemstatusid" = v.id)
     FROM dbo."stocklocation" t
-    CROSS JOIN LATERAL (SELECT coalesce((SELECT 5 FROM dbo.stocktakeitem i WHERE i.stocktakestocklocationid = $3 AND i.stocktakeitemstatusid <> 6
+    CROSS JOIN LATERAL (SELECT coalesce((SELECT 5 FROM dbo.stocktakeitem i WHERE i.stocktakestocklocationid = $3 AND i.stocktakeitemstatusid NOT IN (6, 8, 12)
                                            AND upper(i.stocklocationname) = upper(t.stocklocationname) LIMIT 1),
                                         dbo.stocktakeitem_statusid(t.stocklocationid, $3, $1)) AS id) v
     WHERE ($2 IS NULL OR upper(t."stocklocationname") = upper(btrim($2))) AND t."stocklocationtypeid" IN (2, 3, 7, 8)

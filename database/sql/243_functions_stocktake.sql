@@ -3,7 +3,8 @@
 -- asset scanned in a cage is Expected (it stood there) or Unexpected; completing a cage makes the assets
 -- still pending Missing; the stocktake completes when all its cages are complete. Stocktake status 1 Open,
 -- 2 Complete, 3 Cancelled; item status 1 Expected, 2 Unexpected, 3 Missing, 6 Pending (a place's items also 7 Expected
--- In Different HU, 9 Expected In Unexpected HU). Messages starting with '*' are shown to the user.
+-- In Different HU, 8 Pending In Unexpected HU, 9 Expected In Unexpected HU, 10 Missing From Unexpected HU, 11 Missing In
+-- Missing HU, 12 Pending In Pending HU). Messages starting with '*' are shown to the user.
 -- 210_functions_silos.sql leaves these procedures to this file.
 
 -- "n of m" and its percentage of a stocktake's counts (its texts and percentages).
@@ -78,7 +79,8 @@ CREATE FUNCTION dbo.usp_SaveStocktakeStockLocation_DispatchPallet(stocklocationn
         INOUT stocktakestocklocationid integer DEFAULT NULL)
 LANGUAGE sql AS $$ SELECT dbo.stocktake_addstockitem($2, $1, 8) $$;
 
--- Puts a warehouse place on a stocktake; the stock items standing in it are expected there (Pending).
+-- Puts a warehouse place on a stocktake; the stock items standing in it are expected there (Pending), the cages of its
+-- handling units Pending In Pending HU (12), with their unit as parent.
 CREATE FUNCTION dbo.usp_SaveStocktakeStockLocation_StockLocation(stocklocationid integer DEFAULT NULL, stocktakeid integer DEFAULT NULL,
         INOUT stocktakestocklocationid integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -96,10 +98,13 @@ BEGIN
         RAISE EXCEPTION '*Stock Location % does not exist', $1;
     END IF;
     INSERT INTO dbo.stocktakeitem (stocktakestocklocationid, stocktakeid, stocklocationname, stocktakeitemstatusid, isstockcage,
-            ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname)
-    SELECT usp_SaveStocktakeStockLocation_StockLocation.stocktakestocklocationid, $2, i.stocklocationname, 6, i.stocklocationtypeid = 3,
-           i.stocklocationtypeid = 7, i.stocklocationtypeid = 8, i.stocklocationtypeid <> 2, dbo.stocklocation_fullname($1)
-    FROM dbo.stocklocation i WHERE i.parentstocklocationid = $1 AND i.stocklocationtypeid IN (2, 3, 7, 8);
+            ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname)
+    SELECT usp_SaveStocktakeStockLocation_StockLocation.stocktakestocklocationid, $2, i.stocklocationname, CASE WHEN h.stocklocationid = $1 THEN 6 ELSE 12 END,
+           i.stocklocationtypeid = 3, i.stocklocationtypeid = 7, i.stocklocationtypeid = 8, i.stocklocationtypeid <> 2, dbo.stocklocation_fullname(h.stocklocationid),
+           CASE WHEN h.stocklocationid <> $1 THEN h.stocklocationname END
+    FROM dbo.stocklocation i JOIN dbo.stocklocation h ON h.stocklocationid = i.parentstocklocationid
+    WHERE i.stocklocationtypeid IN (2, 3, 7, 8)
+      AND (h.stocklocationid = $1 OR (i.stocklocationtypeid = 3 AND h.stocklocationtypeid = 7 AND h.parentstocklocationid = $1));
     PERFORM dbo.usp_ProcessStocktake_CalcTotals($2);
 END $$;
 
@@ -156,7 +161,8 @@ END $$;
 
 -- A stock item (cage, handling unit, pallet) scanned in a warehouse place of the stocktake, in the handling unit given:
 -- Expected if it stands there (a cage in its own unit standing there), else Expected In Different HU, Expected In
--- Unexpected HU or Unexpected, as dbo.stocktakeitem_statusid (240) gives it.
+-- Unexpected HU or Unexpected, as dbo.stocktakeitem_statusid (240) gives it. A unit's cages are then Pending where it
+-- stands there, else they come on as Pending In Unexpected HU.
 CREATE FUNCTION dbo.usp_SaveStocktakeItem(stocklocationname text DEFAULT NULL, INOUT stocktakeitemid integer DEFAULT NULL,
         stocktakestocklocationid integer DEFAULT NULL, parenthandlingunitstocklocationname text DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -172,7 +178,7 @@ BEGIN
         SELECT i.stocktakeitemid INTO usp_SaveStocktakeItem.stocktakeitemid FROM dbo.stocktakeitem i
         WHERE i.stocktakestocklocationid = $3 AND upper(i.stocklocationname) = upper(s.stocklocationname);
         IF usp_SaveStocktakeItem.stocktakeitemid IS NOT NULL
-           AND (SELECT i.stocktakeitemstatusid FROM dbo.stocktakeitem i WHERE i.stocktakeitemid = usp_SaveStocktakeItem.stocktakeitemid) <> 6 THEN
+           AND (SELECT i.stocktakeitemstatusid FROM dbo.stocktakeitem i WHERE i.stocktakeitemid = usp_SaveStocktakeItem.stocktakeitemid) NOT IN (6, 8, 12) THEN
             RAISE EXCEPTION '*''%'' has been scanned already', s.stocklocationname;
         END IF;
     END IF;
@@ -190,10 +196,21 @@ BEGIN
         addedbyuserinitials = dbo.fn_CurrentUserInitials(),
         expectedstocklocationstocklocationfullname = coalesce(i.expectedstocklocationstocklocationfullname, dbo.stocklocation_fullname(s.parentstocklocationid))
     WHERE i.stocktakeitemid = usp_SaveStocktakeItem.stocktakeitemid;
+    IF s.stocklocationtypeid = 7 THEN
+        UPDATE dbo.stocktakeitem i SET stocktakeitemstatusid = 6
+        WHERE i.stocktakestocklocationid = $3 AND i.stocktakeitemstatusid = 12 AND upper(i.parenthandlingunitstocklocationname) = upper(s.stocklocationname);
+        INSERT INTO dbo.stocktakeitem (stocktakestocklocationid, stocktakeid, stocklocationname, stocktakeitemstatusid, isstockcage,
+                ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname)
+        SELECT $3, l.stocktakeid, c.stocklocationname, 8, true, false, false, true, dbo.stocklocation_fullname(s.stocklocationid), s.stocklocationname
+        FROM dbo.stocklocation c
+        WHERE c.parentstocklocationid = s.stocklocationid AND c.stocklocationtypeid = 3 AND s.parentstocklocationid IS DISTINCT FROM l.stocklocationid
+          AND NOT EXISTS (SELECT 1 FROM dbo.stocktakeitem x WHERE x.stocktakestocklocationid = $3 AND upper(x.stocklocationname) = upper(c.stocklocationname));
+    END IF;
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
 END $$;
 
--- Completes a cage (or place) of the stocktake: what is still pending is Missing when the answer is Yes.
+-- Completes a cage (or place) of the stocktake: what is still pending is Missing when the answer is Yes (a place's
+-- cages pending in a pending unit Missing In Missing HU, in an unexpected unit Missing From Unexpected HU).
 CREATE FUNCTION dbo.usp_ProcessStocktakeStockLocation_Complete(stocktakestocklocationid integer DEFAULT NULL, ynanswerid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE l dbo.stocktakestocklocation;
@@ -205,7 +222,8 @@ BEGIN
     END IF;
     IF (SELECT a.isyes FROM dbo.ynanswer a WHERE a.ynanswerid = $2) THEN
         UPDATE dbo.stocktakeasset s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
-        UPDATE dbo.stocktakeitem s SET stocktakeitemstatusid = 3 WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid = 6;
+        UPDATE dbo.stocktakeitem s SET stocktakeitemstatusid = CASE s.stocktakeitemstatusid WHEN 6 THEN 3 WHEN 12 THEN 11 ELSE 10 END
+        WHERE s.stocktakestocklocationid = $1 AND s.stocktakeitemstatusid IN (6, 8, 12);
     END IF;
     UPDATE dbo.stocktakestocklocation x SET iscomplete = true, isnotcomplete = false, isnotcompleteorcancelled = false, ynanswerid = $2,
         completeddatetime = localtimestamp, completedbyuserinitials = dbo.fn_CurrentUserInitials()
@@ -219,14 +237,15 @@ RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     UPDATE dbo.stocktakestocklocation x SET
         expectedcount = c.expected, unexpectedcount = c.unexpected, missingcount = c.missing, pendingcount = c.pending,
-        originalcount = c.expected + c.missing + c.pending + c.different, haspending = c.pending > 0,
+        originalcount = c.expected + c.missing + c.pending + c.different + c.inhu, haspending = c.pending > 0,
         stocktakestatusname = CASE WHEN x.iscomplete THEN 'Complete' ELSE 'Open' END
     FROM (SELECT l.stocktakestocklocationid AS id,
                  count(*) FILTER (WHERE s.stocktakeitemstatusid = 1)::int AS expected,
                  count(*) FILTER (WHERE s.stocktakeitemstatusid = 2)::int AS unexpected,
                  count(*) FILTER (WHERE s.stocktakeitemstatusid = 3)::int AS missing,
                  count(*) FILTER (WHERE s.stocktakeitemstatusid = 6)::int AS pending,
-                 count(*) FILTER (WHERE s.stocktakeitemstatusid = 7)::int AS different -- expected there, in another unit
+                 count(*) FILTER (WHERE s.stocktakeitemstatusid = 7)::int AS different, -- expected there, in another unit
+                 count(*) FILTER (WHERE s.stocktakeitemstatusid IN (11, 12))::int AS inhu -- in a unit there, not found
           FROM dbo.stocktakestocklocation l
           LEFT JOIN (SELECT a.stocktakestocklocationid, a.stocktakeitemstatusid FROM dbo.stocktakeasset a
                      UNION ALL SELECT i.stocktakestocklocationid, i.stocktakeitemstatusid FROM dbo.stocktakeitem i) s
