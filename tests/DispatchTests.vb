@@ -283,7 +283,7 @@ Public Class DispatchTests
   ''' (a pallet or layer that does not exist is refused), which, closed, is offered to a dispatch load; taken off the load
   ''' again, the load drops its order but not one added by hand and is Open; put on the load and dispatched, the asset is
   ''' Dispatched, the load shows it and the pallet is Dispatched, while the order's asset on another pallet stays picked
-  ''' (the order is not completed). An open pallet is not offered to a load. Dispatch Loads lists the load by its status
+  ''' (the order is not completed, nor the one added by hand with no asset). An open pallet is not offered to a load. Dispatch Loads lists the load by its status
   ''' with its pallets and dispatch-to client and address. Assign All puts the other closed pallet, not only its assets,
   ''' on a second load (Dispatch Loads counts it).
   ''' </summary>
@@ -360,6 +360,7 @@ Public Class DispatchTests
     Assert.Equal(7, CInt(Scalar(_db, "SELECT AssetStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId)))
     Assert.Equal(2, CInt(Scalar(_db, "SELECT DispatchApprovedStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", otherId)))
     Assert.Equal((False, Nothing), (dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of Boolean)("IsComplete"), dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of String)("CompletedText")))
+    Assert.False(dal.DispatchOrder.Get(handOrder).Data.Rows(0).Field(Of Boolean)("IsComplete"))
     Dim loadsListed = Function(status As Integer) dal.DispatchLoad_List.Get(FilterDispatchLoadStatusID:=status).Data.AsEnumerable().Where(Function(r) r.Field(Of Integer)("DispatchLoadID") = loadId).ToList()
     Assert.Empty(loadsListed(-1))
     Dim listedLoad = loadsListed(3).Single()

@@ -347,7 +347,7 @@ BEGIN
 END $$;
 
 -- Dispatching a load: the assets on its pallets (On Load, put there by the pallets' Assign, 253) are dispatched, the
--- orders are completed and the load takes its dispatch date (today when none is set).
+-- orders of those assets are completed and the load takes its dispatch date (today when none is set).
 CREATE FUNCTION dbo.usp_ProcessDispatchLoad_Dispatch(DispatchLoadID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE
@@ -372,7 +372,7 @@ BEGIN
     UPDATE dbo.dispatchload dl SET dispatchdate = v_date, filterdispatchloadstatusid = 3, trafficlightid = 1,
         dispatchloadstatusname = (SELECT s.dispatchloadstatusname FROM dbo.dispatchloadstatus s WHERE s.dispatchloadstatusid = 3)
     WHERE dl.dispatchloadid = $1;
-    FOR v_orderid IN SELECT lo.dispatchorderid FROM dbo.dispatchloadorder lo WHERE lo.dispatchloadid = $1 LOOP
+    FOR v_orderid IN SELECT DISTINCT l.dispatchorderid FROM dbo.salesorderline l WHERE l.salesorderlineid = ANY (v_ids) LOOP
         UPDATE dbo.dispatchorder o SET lastdispatcheddatetime = localtimestamp, dispatcheddate = v_date, dispatchloadid = $1,
             iscomplete = c.done, completedtext = CASE WHEN c.done THEN to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') END
         FROM (SELECT NOT EXISTS (SELECT 1 FROM dbo.salesorderline l WHERE l.dispatchorderid = v_orderid
