@@ -176,7 +176,7 @@ Public Class DispatchTests
   End Sub
 
   ''' <summary>
-  ''' Dispatch Load Details: Dispatch walks only the load's own orders (a Single order is completed with the load), its
+  ''' Dispatch Load Details: Dispatch walks only the orders of the load's assets (not one added by hand with none), its
   ''' filters offer only its orders' dispatch-to clients, its orders grid row records who saved it and the load who added
   ''' it; the order drop-downs keep open orders (and, for a load, its own) and the load drop-downs open loads.
   ''' </summary>
@@ -191,8 +191,7 @@ Public Class DispatchTests
     Assert.True(dal.DispatchLoadOrder.Save(load, Nothing, singleOrder, 25D).Success)
     Assert.True(dal.DispatchLoadOrder.Save(otherLoad, Nothing, repeatOrder, Nothing).Success)
 
-    Dim walked = dal.DispatchOrder_ByDispatchLoadID.Get(load).Data.AsEnumerable().Select(Function(r) (r.Field(Of Integer)("DispatchOrderID"), r.Field(Of Boolean)("IsSingle"))).ToList()
-    Assert.Equal({(singleOrder, True)}, walked)
+    Assert.Empty(dal.DispatchOrder_ByDispatchLoadID.Get(load).Data.Rows)
     Assert.Equal({mine.ClientID}, dal.Client_DispatchToClientByDispatchLoadID.Get(load).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("DispatchToClientID")))
     Dim row = dal.DispatchLoadOrder.Get(load).Data.Rows.Cast(Of DataRow)().Single()
     Assert.Contains(Date.Today.ToString("dd/MM/yyyy"), row.Field(Of String)("LastUpdatedText"))
@@ -283,7 +282,7 @@ Public Class DispatchTests
   ''' (a pallet or layer that does not exist is refused), which, closed, is offered to a dispatch load; taken off the load
   ''' again, the load drops its order but not one added by hand and is Open; put on the load and dispatched, the asset is
   ''' Dispatched, the load shows it and the pallet is Dispatched, while the order's asset on another pallet stays picked
-  ''' (the order is not completed, nor the one added by hand with no asset). An open pallet is not offered to a load. Dispatch Loads lists the load by its status
+  ''' (the order is not completed, nor the one added by hand with no asset, which Dispatch does not walk). An open pallet is not offered to a load. Dispatch Loads lists the load by its status
   ''' with its pallets and dispatch-to client and address. Assign All puts the other closed pallet, not only its assets,
   ''' on a second load (Dispatch Loads counts it).
   ''' </summary>
@@ -361,6 +360,7 @@ Public Class DispatchTests
     Assert.Equal(2, CInt(Scalar(_db, "SELECT DispatchApprovedStatusID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", otherId)))
     Assert.Equal((False, Nothing), (dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of Boolean)("IsComplete"), dal.DispatchOrder.Get(dispatchOrderId).Data.Rows(0).Field(Of String)("CompletedText")))
     Assert.False(dal.DispatchOrder.Get(handOrder).Data.Rows(0).Field(Of Boolean)("IsComplete"))
+    Assert.Equal({dispatchOrderId}, dal.DispatchOrder_ByDispatchLoadID.Get(loadId).Data.AsEnumerable().Select(Function(r) r.Field(Of Integer)("DispatchOrderID")))
     Dim loadsListed = Function(status As Integer) dal.DispatchLoad_List.Get(FilterDispatchLoadStatusID:=status).Data.AsEnumerable().Where(Function(r) r.Field(Of Integer)("DispatchLoadID") = loadId).ToList()
     Assert.Empty(loadsListed(-1))
     Dim listedLoad = loadsListed(3).Single()

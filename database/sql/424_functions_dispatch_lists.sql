@@ -50,13 +50,15 @@ RETURNS SETOF dbo."usp_getdispatchorderassettype_row" LANGUAGE sql STABLE AS $$
     ORDER BY t.dispatchorderassettypeid
 $$;
 
--- Dispatch Load Details' Dispatch: the orders on the load; a Single order (type 1) is completed with the load.
+-- Dispatch Load Details' Dispatch: the orders of the assets on the load (not one added by hand with none on it); a
+-- Single order (type 1) is completed with the load.
 CREATE TYPE dbo."usp_getdispatchorder_bydispatchloadid_row" AS ("dispatchorderid" integer, "isallassetsdispatched" boolean, "issingle" boolean, "dispatchloadid" integer, "dispatchorderfullname" text);
 CREATE FUNCTION dbo."usp_getdispatchorder_bydispatchloadid"("dispatchloadid" integer DEFAULT NULL)
 RETURNS SETOF dbo."usp_getdispatchorder_bydispatchloadid_row" LANGUAGE sql STABLE AS $$
     SELECT t.dispatchorderid, coalesce(t.isallassetsdispatched, false), t.dispatchordertypeid = 1, lo.dispatchloadid, t.dispatchorderfullname
     FROM dbo.dispatchorder t JOIN dbo.dispatchloadorder lo ON lo.dispatchorderid = t.dispatchorderid
     WHERE lo.dispatchloadid = $1
+      AND EXISTS (SELECT 1 FROM dbo.salesorderline l WHERE l.dispatchorderid = t.dispatchorderid AND l.dispatchloadid = $1)
     ORDER BY t.dispatchorderid
 $$;
 
