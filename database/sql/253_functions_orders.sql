@@ -111,13 +111,14 @@ END $$;
 
 -- Putting picked assets on a dispatch load (On Load, 3) or taking them off it (back to On Pallet, 2): the assets
 -- of one dispatch pallet, or every picked asset of the filters' orders and pallets; their pallets go on the load too.
--- A load the assets leave drops their orders with no asset left on it, and is Open again with no asset left on it.
+-- A load the assets leave drops their orders with no asset left on it (a row saved on its Transport Costs tab stays),
+-- and is Open again with no asset left on it.
 CREATE FUNCTION dbo.SalesOrderLine_SetDispatchLoad(SalesOrderLineIDs integer[], DispatchLoadID integer)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
     DELETE FROM dbo.dispatchloadorder lo USING dbo.salesorderline l
     WHERE l.salesorderlineid = ANY ($1) AND lo.dispatchloadid = l.dispatchloadid AND lo.dispatchorderid = l.dispatchorderid
-      AND lo.dispatchloadid IS DISTINCT FROM $2 AND NOT EXISTS (SELECT 1 FROM dbo.salesorderline x
+      AND lo.dispatchloadid IS DISTINCT FROM $2 AND lo.lastupdatedtext IS NULL AND NOT EXISTS (SELECT 1 FROM dbo.salesorderline x
           WHERE x.dispatchloadid = lo.dispatchloadid AND x.dispatchorderid = lo.dispatchorderid AND x.salesorderlineid <> ALL ($1));
     UPDATE dbo.dispatchload dl SET filterdispatchloadstatusid = 1,
         dispatchloadstatusname = (SELECT s.dispatchloadstatusname FROM dbo.dispatchloadstatus s WHERE s.dispatchloadstatusid = 1)
