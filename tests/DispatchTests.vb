@@ -517,7 +517,8 @@ Public Class AssetDestructionScreenTests
     Assert.Equal(("Signed", CType(8, Integer?)), shown())
   End Sub
 
-  ''' <summary>Dispatch Approval opened by a dispatch order's asset type row (Edit &gt;&gt;) lists only the order's client's assets, and so does Filter.</summary>
+  ''' <summary>Dispatch Approval opened by a dispatch order's asset type row (Edit &gt;&gt;) lists only the order's client's assets, and so does Filter;
+  ''' with an Owner chosen, Approve for Dispatch (All) approves only the listed assets, that owner's.</summary>
   <Fact>
   Public Sub DispatchApprovalFromAnOrdersAssetTypeRowListsOnlyTheOrdersClient()
     Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
@@ -526,6 +527,8 @@ Public Class AssetDestructionScreenTests
     Dim cage = NewCage(_db)
     Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=mine.SalesOrderID, AssetSerialNo:="DAM-" & mine.SalesOrderID, AssetTypeID:=1, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
     Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=other.SalesOrderID, AssetSerialNo:="DAX-" & other.SalesOrderID, AssetTypeID:=1, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
+    Dim owned = dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=mine.SalesOrderID, AssetSerialNo:="DAO-" & mine.SalesOrderID, AssetTypeID:=1, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1")
+    Assert.True(dal.SalesOrderLine_UpdateOwnerClient.Execute(other.ClientID, owned.ReturnValue).Success)
     Dim dispatchOrderId = CInt(dal.DispatchOrder.Save("PO-1", mine.ClientID, Nothing, 1, mine.ClientID, Nothing, Nothing, False, 1, False, Nothing).ReturnValue)
     Assert.True(dal.DispatchOrderAssetType.Save(Nothing, 1, Nothing, dispatchOrderId, 5).Success)
     Dim order = Ui.OpenScreen(Of GALROREN.Main.Screens.DispatchOrder.Details.Fields)(_form,
@@ -542,6 +545,22 @@ Public Class AssetDestructionScreenTests
                      Return True
                    End Function)
     Assert.Equal({mine.ClientID}, clients())
+    Ui.OnUI(_form, Function()
+                     fields.OwnerClientIDFilterComboBox.SelectedValue = other.ClientID
+                     fields.FilterPanelFilterButton.ButtonControl.PerformClick()
+                     Return True
+                   End Function)
+    _form.BeginInvoke(New Action(Sub() fields.SalesOrderLine_DispatchApproval_ApproveAllForDispatchButton.ButtonControl.PerformClick()))
+    For Each answer In {"Yes", "OK"} ' "approve 1 Asset(s) for dispatch?", then "1 Asset(s) have been approved"
+      Dim box As System.Windows.Forms.Form = Nothing
+      Ui.WaitUntil(Function()
+                     box = Ui.OnUI(_form, Function() System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox")))
+                     Return box IsNot Nothing AndAlso Ui.OnUI(box, Function() Ui.Descendants(box).Any(Function(b) TypeOf b Is System.Windows.Forms.Button AndAlso b.Text.Replace("&", "") = answer))
+                   End Function, answer)
+      box.BeginInvoke(New Action(Sub() Ui.Descendants(box).OfType(Of System.Windows.Forms.Button)().First(Function(b) b.Text.Replace("&", "") = answer).PerformClick()))
+      Ui.WaitUntil(Function() box.IsDisposed OrElse Not Ui.OnUI(_form, Function() box.Visible), "the box to close")
+    Next
+    Assert.Equal("DAO-" & mine.SalesOrderID, Scalar(_db, "SELECT string_agg(AssetSerialNo, ',') FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId))
   End Sub
 
   ''' <summary>Add Dispatch Pallets to Dispatch Load: a closed pallet's Selected? takes the tick, and Assign puts the ticked pallet on the load;

@@ -42,7 +42,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
                                                                                 cfg.IsNotInStorageFilterCheckBox.IsChecked.Value,
                                                                                 cfg.LocationIDFilterComboBox.SelectedValue,
                                                                                 cfg.ManufacturerIDFilterComboBox.SelectedValue,
-                                                                                cfg.OwnerClientID,
+                                                                                cfg.OwnerClientIDFilterComboBox.SelectedValue,
                                                                                 cfg.SalesOrderID,
                                                                                 cfg.RepatAssetDecisionIDFilterComboBox.SelectedValue,
                                                                                 cfg.HandlingUnitStockLocationNameFilterTextBox.Value,
