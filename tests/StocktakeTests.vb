@@ -16,6 +16,7 @@ Public Class StocktakeTests
   Private ReadOnly _form As GALROREN.Main.Screens.MainForm
   Private ReadOnly _dal As AppDBService
   Private ReadOnly _db As DatabaseFixture
+  Private _asked As String ' the last question Press answered
 
   Public Sub New(db As DatabaseFixture, window As LoggedInWindow)
     _db = db
@@ -173,7 +174,10 @@ Public Class StocktakeTests
                              Silos.StocktakeStockLocation_StocktakeItemCount.Fields.UNEXPECTEDSTOCKCAGECOUNT, Silos.StocktakeStockLocation_StocktakeItemCount.Fields.PENDINGSTOCKCAGECOUNT,
                              Silos.StocktakeStockLocation_StocktakeItemCount.Fields.PENDINGHANDLINGUNITCOUNT, Silos.StocktakeStockLocation_StocktakeItemCount.Fields.PENDINGINPENDINGHUCOUNT,
                              Silos.StocktakeStockLocation_StocktakeItemCount.Fields.PENDINGINUNEXPECTEDHUCOUNT}.Select(Function(f) counts.Field(Of Integer)(f)))
-    Assert.True(_dal.StocktakeStockLocation_Complete.Execute(line, 4).Success) ' Complete Warehouse Stock, Yes
+    Dim complete = OpenDialog(Of StocktakeStockLocation_StockLocationComplete.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(StocktakeStockLocation_StockLocationComplete.Editor.Configuration), New StocktakeStockLocation_StockLocationComplete.Editor.SpawnParameters With {.StocktakeStockLocationID = line}))
+    Assert.Null(Press(complete.MainSaveButton, "Yes"))
+    Assert.Contains("* 2 Pending Items(s) will be marked as Missing", _asked)
+    Ui.WaitUntil(Function() App.MainForm.CurrentDialog Is Nothing, "the dialog to close")
     _dal.ExpireAllCache()
     Dim items = _dal.StocktakeItem_FullList.Get(False, False, line, Nothing, Nothing, stocktake, False, False).Data.AsEnumerable()
     Assert.Equal({"Missing", "Missing", "Missing In Missing HU", "Missing From Unexpected HU"}, {units(1)}.Concat(cages).Select(Function(c) items.Single(Function(r) r.Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKLOCATIONNAME) = c).Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKTAKEITEMSTATUSNAME)))
@@ -300,6 +304,7 @@ Public Class StocktakeTests
       Dim text = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(box))
       Dim yes = Ui.OnUI(box, Function() Descendants(box).OfType(Of System.Windows.Forms.Button)().FirstOrDefault(Function(b) answer IsNot Nothing AndAlso b.Text.Replace("&", "") = answer))
       If yes IsNot Nothing Then
+        _asked = text
         box.BeginInvoke(New Action(AddressOf yes.PerformClick))
       Else
         shown = text

@@ -76,7 +76,7 @@ Public Class DataBinder
       If Not _cfg.IsInitialised Then
         .StockLocationName = Nothing
         .StocktakeStockLocationID = Nothing
-        .PendingCount = Nothing
+        .PendingCount = 0
         .PendingInPendingHUCount = Nothing
         .PendingInUnexpectedHUCount = Nothing
         .YNAnswerID = Nothing
