@@ -43,6 +43,17 @@ BEGIN
     END IF;
 END $$;
 
+-- The assets in stock in a stock cage (type 3) or dispatch pallet of a stocktake row are expected there (Pending).
+CREATE FUNCTION dbo.stocktake_addassets(stocktakeid integer, stocktakestocklocationid integer, stocklocationid integer,
+        stocklocationname text, typeid integer) RETURNS void LANGUAGE sql AS $$
+    INSERT INTO dbo.stocktakeasset (stocktakeid, stocktakestocklocationid, assetid, assetserialno, assetmodelid, assettypeid,
+            expectedstocklocationid, expectedstocklayerstocklocationfullname, stocktakeitemstatusid, consignmentclientid)
+    SELECT $1, $2, a.assetid, a.assetserialno, a.assetmodelid, a.assettypeid, coalesce(a.stocklayerstocklocationid, a.dispatchpalletstocklocationid),
+           coalesce(a.instockstocklocationname, $4), 6, a.consignmentclientid
+    FROM dbo.asset a
+    WHERE CASE WHEN $5 = 3 THEN a.stockcagestocklocationid ELSE a.dispatchpalletstocklocationid END = $3 AND a.isinstock;
+$$;
+
 -- Puts a stock cage (or dispatch pallet) on a stocktake; the assets standing in it are expected there (Pending).
 CREATE FUNCTION dbo.stocktake_addstockitem(stocktakeid integer, stocklocationname text, typeid integer) RETURNS integer
 LANGUAGE plpgsql AS $$
@@ -62,12 +73,7 @@ BEGIN
             v_item.layercount, v_item.isinternal, (SELECT t.stocktaketypeid FROM dbo.stocktake t WHERE t.stocktakeid = $1), true, true,
             v_item.parentstocklocationname)
     RETURNING s.stocktakestocklocationid INTO v_id;
-    INSERT INTO dbo.stocktakeasset (stocktakeid, stocktakestocklocationid, assetid, assetserialno, assetmodelid, assettypeid,
-            expectedstocklocationid, expectedstocklayerstocklocationfullname, stocktakeitemstatusid, consignmentclientid)
-    SELECT $1, v_id, a.assetid, a.assetserialno, a.assetmodelid, a.assettypeid, coalesce(a.stocklayerstocklocationid, a.dispatchpalletstocklocationid),
-           coalesce(a.instockstocklocationname, v_item.stocklocationname), 6, a.consignmentclientid
-    FROM dbo.asset a
-    WHERE CASE WHEN $3 = 3 THEN a.stockcagestocklocationid ELSE a.dispatchpalletstocklocationid END = v_item.stocklocationid AND a.isinstock;
+    PERFORM dbo.stocktake_addassets($1, v_id, v_item.stocklocationid, v_item.stocklocationname, $3);
     PERFORM dbo.usp_ProcessStocktake_CalcTotals($1);
     RETURN v_id;
 END $$;
