@@ -86,8 +86,9 @@ Public Class StockScreensTests
 
   ''' <summary>
   ''' Handling Units, Stock Cages and Stock Item Movements name stock locations by their own names: a batch of units names its
-  ''' first; each lists its place, its cages and when it was added; a cage moved from one unit into the other lists that unit and
-  ''' its place, and the movements list and its CSV keep to the filter, naming the cage, units and place.
+  ''' first and only its units are the last added (Batch Add prints their labels); each lists its place, its cages and when
+  ''' it was added; a cage moved from one unit into the other lists that unit and its place, and the movements list and its
+  ''' CSV keep to the filter, naming the cage, units and place.
   ''' </summary>
   <Fact>
   Public Sub HandlingUnitsCagesAndMovementsAreNamedByTheirStockLocations()
@@ -95,6 +96,7 @@ Public Class StockScreensTests
     Dim locationId = CInt(RunSql(_db, "INSERT INTO dbo.Location (LocationName) VALUES ('Store ' || @p0) RETURNING LocationID", Guid.NewGuid().ToString("N").Substring(0, 6)))
     Dim rack = "RACK-" & locationId
     Dim place = CInt(RunSql(_db, "INSERT INTO dbo.StockLocation (StockLocationTypeID, LocationID, StockLocationNoText, IsActive) VALUES (1, @p0, @p1, true) RETURNING StockLocationID", locationId, rack))
+    Assert.True(dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, True, 1, Nothing).Success) ' an earlier batch
     Dim added = dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 2, True, locationId, place)
     Assert.True(added.Success, added.ErrorMessage)
     Dim first = "H" & CInt(added.ReturnValue), second = "H" & (CInt(added.ReturnValue) + 1)
@@ -103,6 +105,7 @@ Public Class StockScreensTests
 
     Dim units = dal.StockLocation_HandlingUnitList.Get(False, locationId).Data.AsEnumerable().ToList()
     Assert.Equal({first, second}, units.Select(Function(r) r.Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.STOCKLOCATIONNAME)))
+    Assert.Equal({first, second}, dal.StockLocation_HandlingUnitList.Get(IsLastAdded:=True).Data.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.STOCKLOCATIONNAME)))
     Assert.All(units, Sub(r) Assert.Equal(rack, r.Field(Of String)(Silos.StockLocation_HandlingUnitList.Fields.PARENTSTOCKLOCATIONNAME)))
     Assert.Equal(rack, dal.StockLocation_HandlingUnit.Get(CInt(added.ReturnValue)).Data.Rows(0).Field(Of String)(Silos.StockLocation_HandlingUnit.Fields.PARENTSTOCKLOCATIONNAME)) ' Handling Unit Details
     Assert.Equal({0, 1}, units.Select(Function(r) r.Field(Of Integer)(Silos.StockLocation_HandlingUnitList.Fields.STOCKCAGECOUNT)))

@@ -218,7 +218,7 @@ BEGIN
     PERFORM dbo.stocklocation_calctotals(v_cage);
 END $$;
 
--- Adds HandlingUnitCount handling units; the first one's ID comes back.
+-- Adds HandlingUnitCount handling units, from now the last added (islastadded); the first one's ID comes back.
 CREATE FUNCTION dbo.usp_ProcessStockLocation_BatchAddHandlingUnit(consignmentclientid integer DEFAULT NULL,
         handlingunitcount integer DEFAULT NULL, isinternal boolean DEFAULT NULL, locationid integer DEFAULT NULL,
         parentstocklocationid integer DEFAULT NULL, INOUT handlingunitstocklocationid integer DEFAULT NULL)
@@ -229,10 +229,11 @@ BEGIN
     IF coalesce($2, 0) < 1 THEN
         RAISE EXCEPTION '*Please enter the number of Handling Units to add';
     END IF;
+    UPDATE dbo.stocklocation s SET islastadded = false WHERE s.islastadded;
     FOR i IN 1 .. $2 LOOP
         INSERT INTO dbo.stocklocation AS s (stocklocationtypeid, ishandlingunit, consignmentclientid, isinternal, isnotinternal,
-                locationid, parentstocklocationid, isactive, isnotactive, stocklocationstatusid, addeddatetime, ismoveable)
-        VALUES (7, true, $1, coalesce($3, false), NOT coalesce($3, false), $4, $5, true, false, 4, localtimestamp, true)
+                locationid, parentstocklocationid, isactive, isnotactive, stocklocationstatusid, addeddatetime, ismoveable, islastadded)
+        VALUES (7, true, $1, coalesce($3, false), NOT coalesce($3, false), $4, $5, true, false, 4, localtimestamp, true, true)
         RETURNING s.stocklocationid INTO v_id;
         UPDATE dbo.stocklocation s SET stocklocationno = s.stocklocationid, handlingunitstocklocationid = s.stocklocationid,
             addedtext = dbo.SavedByText()
@@ -502,6 +503,7 @@ RETURNS SETOF dbo."usp_getstocklocation_handlingunitlist_row" LANGUAGE sql STABL
       AND ($3 IS NULL OR t."parentstocklocationid" = $3)
       AND ($5 IS NULL OR t."consignmentclientid" = $5)
       AND (NOT coalesce($6, false) OR t."isinternal")
+      AND (NOT coalesce($7, false) OR t."islastadded")
     ORDER BY t."stocklocationid"
 $$;
 
