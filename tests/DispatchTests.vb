@@ -560,27 +560,33 @@ Public Class AssetDestructionScreenTests
                      Return True
                    End Function)
     _form.BeginInvoke(New Action(Sub() fields.SalesOrderLine_DispatchApproval_ApproveAllForDispatchButton.ButtonControl.PerformClick()))
-    For Each answer In {"Yes", "OK"} ' "approve 1 Asset(s) for dispatch?", then "1 Asset(s) have been approved"
-      Dim box As System.Windows.Forms.Form = Nothing
-      Ui.WaitUntil(Function()
-                     box = Ui.OnUI(_form, Function() System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox")))
-                     Return box IsNot Nothing AndAlso Ui.OnUI(box, Function() Ui.Descendants(box).Any(Function(b) TypeOf b Is System.Windows.Forms.Button AndAlso b.Text.Replace("&", "") = answer))
-                   End Function, answer)
-      box.BeginInvoke(New Action(Sub() Ui.Descendants(box).OfType(Of System.Windows.Forms.Button)().First(Function(b) b.Text.Replace("&", "") = answer).PerformClick()))
-      Ui.WaitUntil(Function() box.IsDisposed OrElse Not Ui.OnUI(_form, Function() box.Visible), "the box to close")
-    Next
+    Answer("Yes", "OK") ' "approve 1 Asset(s) for dispatch?", then "1 Asset(s) have been approved"
     Assert.Equal("DAO-" & mine.SalesOrderID, Scalar(_db, "SELECT string_agg(AssetSerialNo, ',') FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId))
   End Sub
 
+  ''' <summary>Answers the message boxes a pressed button shows, one answer a box, in turn.</summary>
+  Private Sub Answer(ParamArray answers() As String)
+    For Each reply In answers
+      Dim box As System.Windows.Forms.Form = Nothing
+      Ui.WaitUntil(Function()
+                     box = Ui.OnUI(_form, Function() System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox")))
+                     Return box IsNot Nothing AndAlso Ui.OnUI(box, Function() Ui.Descendants(box).Any(Function(b) TypeOf b Is System.Windows.Forms.Button AndAlso b.Text.Replace("&", "") = reply))
+                   End Function, reply)
+      box.BeginInvoke(New Action(Sub() Ui.Descendants(box).OfType(Of System.Windows.Forms.Button)().First(Function(b) b.Text.Replace("&", "") = reply).PerformClick()))
+      Ui.WaitUntil(Function() box.IsDisposed OrElse Not Ui.OnUI(_form, Function() box.Visible), "the box to close")
+    Next
+  End Sub
+
   ''' <summary>Add Dispatch Pallets to Dispatch Load: a closed pallet's Selected? takes the tick, and Assign puts the ticked pallet on the load;
-  ''' a pallet ticked and unticked again stays off it.</summary>
+  ''' a pallet ticked and unticked again stays off it. With both on it, Dispatch on Dispatch Load Details asks about the Repeat order,
+  ''' all of whose assets it dispatched, and No leaves the order open.</summary>
   <Fact>
   Public Sub TickedPalletIsAssignedToTheLoad()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Pallet tick " & Guid.NewGuid().ToString("N").Substring(0, 6))
     Dim serial = "PTK-" & order.SalesOrderID
     CheckIn(dal, order.SalesOrderID, NewCage(_db), serial, serial & "-2")
-    Dim dispatchOrderId = CInt(dal.DispatchOrder.Save("PO-1", order.ClientID, Nothing, Nothing, order.ClientID, Nothing, Nothing, True, 1, False, Nothing).ReturnValue)
+    Dim dispatchOrderId = CInt(dal.DispatchOrder.Save("PO-1", order.ClientID, Nothing, 2, order.ClientID, Nothing, Nothing, True, 1, False, Nothing).ReturnValue)
     Dim lineIds = {serial, serial & "-2"}.Select(Function(s) CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", s))).ToList()
     lineIds.ForEach(Sub(lineId) Assert.True(dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, False).Success))
     Assert.True(dal.DispatchOrder_AvailableToProcess.Execute(dispatchOrderId, False).Success)
@@ -611,6 +617,12 @@ Public Class AssetDestructionScreenTests
     Ui.WaitUntil(Function() Convert.ToString(Scalar(_db, "SELECT DispatchLoadID FROM dbo.StockLocation WHERE StockLocationID = @p0", shown.Ticked)) = CStr(loadId), "the ticked pallet on the load")
     ' The rows are saved in grid order, so the unticked pallet's turn has passed.
     Assert.Equal("", Convert.ToString(Scalar(_db, "SELECT DispatchLoadID FROM dbo.StockLocation WHERE StockLocationID = @p0", shown.Unticked)))
+    Assert.True(dal.StockLocation_AssignDispatchPalletDispatchLoadID.Execute(loadId, shown.Unticked, False).Success)
+    Dim load = Ui.OpenScreen(Of GALROREN.Main.Screens.DispatchLoad.Details.Fields)(_form,
+                 Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.DispatchLoad.Details.Configuration), New GALROREN.Main.Screens.DispatchLoad.Details.SpawnParameters With {.DispatchLoadID = loadId}, False))
+    _form.BeginInvoke(New Action(Sub() load.DispatchButton.ButtonControl.PerformClick()))
+    Answer("Yes", "No") ' "dispatch 2 Dispatch Pallet(s)?", then "mark this order as 'Complete'?"
+    Assert.False(CBool(Scalar(_db, "SELECT IsComplete FROM dbo.DispatchOrder WHERE DispatchOrderID = @p0", dispatchOrderId)))
   End Sub
 
 End Class

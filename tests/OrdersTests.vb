@@ -366,7 +366,7 @@ Public Class OrdersTests
 
   ''' <summary>
   ''' Dispatch: assets approved onto a dispatch order are picked by emptying their stock cage, the order is put
-  ''' on a dispatch load and the load is dispatched: the assets are Dispatched and the order complete.
+  ''' on a dispatch load and the load is dispatched: the assets are Dispatched and the (Single) order complete.
   ''' </summary>
   <Fact>
   Public Sub DispatchOrderAssetsArePickedLoadedAndDispatched()
@@ -376,7 +376,7 @@ Public Class OrdersTests
     CheckIn(dal, order.SalesOrderID, cage, "DSP-1", "DSP-2")
     ' The Dispatch Order screen's pick priorities (Enums.DispatchOrderPriority).
     Assert.Equal({"High", "Medium", "Low"}, dal.DispatchOrderPriority.Get().Data.AsEnumerable().Select(Function(r) r.Field(Of String)("PriorityName")))
-    Dim saved = dal.DispatchOrder.Save(Nothing, order.ClientID, Nothing, Nothing, order.ClientID, Nothing, Nothing, False, Nothing, False, Nothing)
+    Dim saved = dal.DispatchOrder.Save(Nothing, order.ClientID, Nothing, 1, order.ClientID, Nothing, Nothing, False, Nothing, False, Nothing) ' Single
     Assert.True(saved.Success, saved.ErrorMessage)
     Dim dispatchOrderId = CInt(saved.ReturnValue)
     For Each lineId In {"DSP-1", "DSP-2"}.Select(Function(s) CInt(Scalar(_db, "SELECT SalesOrderLineID FROM dbo.SalesOrderLine WHERE AssetSerialNo = @p0", s)))

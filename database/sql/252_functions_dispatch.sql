@@ -347,7 +347,8 @@ BEGIN
 END $$;
 
 -- Dispatching a load: the assets on its pallets (On Load, put there by the pallets' Assign, 253) are dispatched, the
--- orders of those assets are completed and the load takes its dispatch date (today when none is set).
+-- Single orders (type 1) of those assets are completed (a Repeat order is left to Dispatch Load Details' question)
+-- and the load takes its dispatch date (today when none is set).
 CREATE FUNCTION dbo.usp_ProcessDispatchLoad_Dispatch(DispatchLoadID integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE
@@ -374,7 +375,9 @@ BEGIN
     WHERE dl.dispatchloadid = $1;
     FOR v_orderid IN SELECT DISTINCT l.dispatchorderid FROM dbo.salesorderline l WHERE l.salesorderlineid = ANY (v_ids) LOOP
         UPDATE dbo.dispatchorder o SET lastdispatcheddatetime = localtimestamp, dispatcheddate = v_date, dispatchloadid = $1,
-            iscomplete = c.done, completedtext = CASE WHEN c.done THEN to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') END
+            iscomplete = CASE WHEN o.dispatchordertypeid = 1 THEN c.done ELSE o.iscomplete END,
+            completedtext = CASE WHEN o.dispatchordertypeid IS DISTINCT FROM 1 THEN o.completedtext
+                                 WHEN c.done THEN to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') END
         FROM (SELECT NOT EXISTS (SELECT 1 FROM dbo.salesorderline l WHERE l.dispatchorderid = v_orderid
                                  AND l.dispatchapprovedstatusid <> 4) AS done) c
         WHERE o.dispatchorderid = v_orderid;
