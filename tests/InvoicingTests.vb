@@ -400,7 +400,8 @@ Public Class InvoicingTests
 
   ''' <summary>
   ''' A dispatch load order's transport cost is, once its load is dispatched, a Transport Outbound Cost Plus Basis line on the order
-  ''' of its asset, priced at that cost with the client's markup, so the order's statement can be confirmed.
+  ''' of its asset, priced at that cost with the client's markup, so the order's statement can be confirmed; a cost typed for a
+  ''' dispatch order with no asset on the load is one line (made once) on no order, for that dispatch order's client.
   ''' </summary>
   <Fact>
   Public Sub DispatchedLoadsTransportCostIsPricedAtItsCostWithTheMarkup()
@@ -411,6 +412,8 @@ Public Class InvoicingTests
     Dim loadId = CInt(dal.DispatchLoad.Save(Nothing, Nothing, "Driver", Nothing, 1, Nothing, "AB12 CDE", Nothing, False).ReturnValue)
     OrdersData.Scalar(_db, "UPDATE dbo.SalesOrderLine SET DispatchOrderID = @p0, DispatchLoadID = @p1, DispatchApprovedStatusID = 3 WHERE SalesOrderID = @p2", dispatchOrderId, loadId, order.SalesOrderID) ' picked onto the load
     Assert.True(dal.DispatchLoadOrder.Save(loadId, Nothing, dispatchOrderId, 40D).Success)
+    Dim handOrderId = CInt(OrdersData.Scalar(_db, "INSERT INTO dbo.DispatchOrder (ConsignmentClientID, DispatchOrderNo) VALUES (@p0, @p0 + 1000) RETURNING DispatchOrderID", order.ClientID))
+    Assert.True(dal.DispatchLoadOrder.Save(loadId, Nothing, handOrderId, 20D).Success) ' added by hand on the Transport Costs tab
     Assert.True(dal.DispatchLoad_Dispatch.Execute(loadId).Success)
     For Each t In {38, 55}
       Dim priceId = CInt(dal.ClientPrice.Save(Nothing, Nothing, order.ClientID, Nothing, Nothing, t, Nothing).ReturnValue)
@@ -424,6 +427,10 @@ Public Class InvoicingTests
     Assert.Equal(loadId, transport.Field(Of Integer)("DISPATCHLOADNO"))
     Assert.True(dal.ClientInvoice_StatementConfirmed.Execute(invoiceId).Success)
     Assert.Equal(55D, Invoice(dal, invoiceId).Field(Of Decimal)("TotalPriceExcVAT"))
+    For i = 1 To 2 ' the price refresh of Add Consignment Order Invoice(s), run twice
+      Assert.True(dal.ClientInvoiceLine_ClientPriceRefresh.Execute(Nothing, True, False, Nothing).Success)
+    Next
+    Assert.Equal($"1 {order.ClientID} 20", CStr(OrdersData.Scalar(_db, "SELECT concat_ws(' ', count(*), max(ClientID), max(ItemCost)) FROM dbo.ClientInvoiceLine WHERE InvoiceLineTypeID = 55 AND SalesOrderID IS NULL AND DispatchOrderNo = @p0 + 1000", order.ClientID)))
   End Sub
 
   ''' <summary>

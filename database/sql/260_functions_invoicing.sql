@@ -23,7 +23,8 @@ $$;
 -- an Asset Check In line (type 38) per checked-in asset and one of its service item's line type per processed service
 -- step (one per asset and line type, as the check-in's); a Transport Inbound Cost Plus Basis line (54) for an order with a
 -- transport cost once its assets are checked in, and a Transport Outbound Cost Plus Basis line (55) per dispatch load
--- order with a transport cost once its load is dispatched, on the order of its first asset.
+-- order with a transport cost once its load is dispatched, on the order of its first asset on the load (with none there,
+-- on no order, for the dispatch order's client).
 CREATE FUNCTION dbo.ClientInvoiceLine_AddAssetActivity(SalesOrderID integer)
 RETURNS void LANGUAGE sql AS $$
     INSERT INTO dbo.clientinvoiceline (clientid, salesorderid, salesorderno, assetid, assetserialno, assettypeid, assetmodelid,
@@ -49,24 +50,24 @@ RETURNS void LANGUAGE sql AS $$
     INSERT INTO dbo.clientinvoiceline (clientid, salesorderid, salesorderno, dispatchloadid, dispatchloadno, dispatchorderno,
             invoicelinetypeid, itemqty, processeddate, processeddatetime, fromdate, todate, istransportinboundcostplusbasis,
             istransportoutboundcostplusbasis, consignmentclientname)
-    SELECT o.consignmentclientid, o.salesorderid, o.salesorderno, t.dispatchloadid, t.dispatchloadno, t.dispatchorderno,
+    SELECT coalesce(o.consignmentclientid, t.consignmentclientid), o.salesorderid, o.salesorderno, t.dispatchloadid, t.dispatchloadno, t.dispatchorderno,
            t.invoicelinetypeid, 1, t.processeddate, t.processeddate, t.processeddate, t.processeddate, t.invoicelinetypeid = 54,
-           t.invoicelinetypeid = 55, (SELECT c.clientname FROM dbo.client c WHERE c.clientid = o.consignmentclientid)
+           t.invoicelinetypeid = 55, (SELECT c.clientname FROM dbo.client c WHERE c.clientid = coalesce(o.consignmentclientid, t.consignmentclientid))
     FROM (SELECT l.salesorderid, 54 AS invoicelinetypeid, NULL::integer AS dispatchloadid, NULL::integer AS dispatchloadno,
-                 NULL::integer AS dispatchorderno, min(l.checkedindate) AS processeddate
+                 NULL::integer AS dispatchorderno, min(l.checkedindate) AS processeddate, NULL::integer AS consignmentclientid
           FROM dbo.salesorderline l JOIN dbo.salesorder x ON x.salesorderid = l.salesorderid
           WHERE l.checkedindate IS NOT NULL AND coalesce(x.transportcost, 0) <> 0
           GROUP BY l.salesorderid
           UNION ALL
           SELECT (SELECT l.salesorderid FROM dbo.salesorderline l WHERE l.dispatchloadid = lo.dispatchloadid
                   AND l.dispatchorderid = lo.dispatchorderid ORDER BY l.salesorderlineid LIMIT 1),
-                 55, d.dispatchloadid, d.dispatchloadno, r.dispatchorderno, d.dispatchdate
+                 55, d.dispatchloadid, d.dispatchloadno, r.dispatchorderno, d.dispatchdate, r.consignmentclientid
           FROM dbo.dispatchloadorder lo JOIN dbo.dispatchload d ON d.dispatchloadid = lo.dispatchloadid
           JOIN dbo.dispatchorder r ON r.dispatchorderid = lo.dispatchorderid
           WHERE d.filterdispatchloadstatusid = 3 AND coalesce(lo.transportcost, 0) <> 0) t
-    JOIN dbo.salesorder o ON o.salesorderid = t.salesorderid
+    LEFT JOIN dbo.salesorder o ON o.salesorderid = t.salesorderid
     WHERE ($1 IS NULL OR o.salesorderid = $1)
-      AND NOT EXISTS (SELECT 1 FROM dbo.clientinvoiceline x WHERE x.invoicelinetypeid = t.invoicelinetypeid AND x.salesorderid = o.salesorderid
+      AND NOT EXISTS (SELECT 1 FROM dbo.clientinvoiceline x WHERE x.invoicelinetypeid = t.invoicelinetypeid AND x.salesorderid IS NOT DISTINCT FROM o.salesorderid
                       AND x.dispatchloadid IS NOT DISTINCT FROM t.dispatchloadid AND x.dispatchorderno IS NOT DISTINCT FROM t.dispatchorderno)
     ORDER BY o.salesorderid, t.invoicelinetypeid, t.dispatchloadid;
 $$;
