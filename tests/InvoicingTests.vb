@@ -401,7 +401,8 @@ Public Class InvoicingTests
   ''' <summary>
   ''' A dispatch load order's transport cost is, once its load is dispatched, a Transport Outbound Cost Plus Basis line on the order
   ''' of its asset, priced at that cost with the client's markup, so the order's statement can be confirmed; a cost typed for a
-  ''' dispatch order with no asset on the load is one line (made once) on no order, for that dispatch order's client.
+  ''' dispatch order with no asset on the load is one line (made once) on no order, for that dispatch order's client, on its
+  ''' General statement.
   ''' </summary>
   <Fact>
   Public Sub DispatchedLoadsTransportCostIsPricedAtItsCostWithTheMarkup()
@@ -427,10 +428,11 @@ Public Class InvoicingTests
     Assert.Equal(loadId, transport.Field(Of Integer)("DISPATCHLOADNO"))
     Assert.True(dal.ClientInvoice_StatementConfirmed.Execute(invoiceId).Success)
     Assert.Equal(55D, Invoice(dal, invoiceId).Field(Of Decimal)("TotalPriceExcVAT"))
-    For i = 1 To 2 ' the price refresh of Add Consignment Order Invoice(s), run twice
-      Assert.True(dal.ClientInvoiceLine_ClientPriceRefresh.Execute(Nothing, True, False, Nothing).Success)
+    For i = 1 To 2 ' Generate General Statement(s) (job 729), run twice
+      Dim result = GALROREN.Common.Jobs.JobManager.Execute(Nothing, Constants.Enums.DBScheduleJobDef.ExecProcClientInvoiceRefresh, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+      Assert.True(result.Result = Constants.Enums.EventStatus.Success, result.JobErrorMessage)
     Next
-    Assert.Equal($"1 {order.ClientID} 20", CStr(OrdersData.Scalar(_db, "SELECT concat_ws(' ', count(*), max(ClientID), max(ItemCost)) FROM dbo.ClientInvoiceLine WHERE InvoiceLineTypeID = 55 AND SalesOrderID IS NULL AND DispatchOrderNo = @p0 + 1000", order.ClientID)))
+    Assert.Equal($"1 {order.ClientID} 20 true 1", CStr(OrdersData.Scalar(_db, "SELECT concat_ws(' ', count(*), max(ClientID), max(ItemCost), (max(LinePriceExcVAT) = 25)::text, count(ClientInvoiceID)) FROM dbo.ClientInvoiceLine WHERE InvoiceLineTypeID = 55 AND SalesOrderID IS NULL AND DispatchOrderNo = @p0 + 1000", order.ClientID)))
   End Sub
 
   ''' <summary>

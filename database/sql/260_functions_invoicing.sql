@@ -315,7 +315,7 @@ BEGIN
 END $$;
 
 -- The General Invoicing statements: for each client with a client price, one of the activity lines not on an invoice yet
--- of its consignment orders invoiced by General Invoicing.
+-- of its consignment orders invoiced by General Invoicing, and of no consignment order (a dispatch order's transport cost).
 CREATE FUNCTION dbo.ClientInvoice_AddGeneral()
 RETURNS integer LANGUAGE plpgsql AS $$
 DECLARE
@@ -324,14 +324,14 @@ DECLARE
     n integer := 0;
 BEGIN
     PERFORM dbo.ClientInvoiceLine_AddAssetActivity(NULL);
-    FOR v_clientid IN SELECT DISTINCT l.clientid FROM dbo.clientinvoiceline l JOIN dbo.salesorder o ON o.salesorderid = l.salesorderid
-                      WHERE l.clientinvoiceid IS NULL AND o.clientinvoicegrouptypeid = 1
+    FOR v_clientid IN SELECT DISTINCT l.clientid FROM dbo.clientinvoiceline l LEFT JOIN dbo.salesorder o ON o.salesorderid = l.salesorderid
+                      WHERE l.clientinvoiceid IS NULL AND (l.salesorderid IS NULL OR o.clientinvoicegrouptypeid = 1)
                         AND EXISTS (SELECT 1 FROM dbo.clientprice p JOIN dbo.clientpriceitem i ON i.clientpriceid = p.clientpriceid
                                     WHERE p.clientid = l.clientid) LOOP
         v_id := dbo.ClientInvoice_New(v_clientid, NULL, NULL, false, NULL);
         UPDATE dbo.clientinvoiceline l SET clientinvoiceid = v_id, hasclientinvoiceid = v_id, invoiceref = 'INV' || lpad(v_id::text, 6, '0')
         WHERE l.clientinvoiceid IS NULL AND l.clientid = v_clientid
-          AND l.salesorderid IN (SELECT o.salesorderid FROM dbo.salesorder o WHERE o.clientinvoicegrouptypeid = 1);
+          AND (l.salesorderid IS NULL OR l.salesorderid IN (SELECT o.salesorderid FROM dbo.salesorder o WHERE o.clientinvoicegrouptypeid = 1));
         PERFORM dbo.usp_ProcessClientInvoiceLine_ClientPriceRefresh(v_id);
         n := n + 1;
     END LOOP;
