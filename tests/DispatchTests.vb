@@ -304,7 +304,7 @@ Public Class DispatchTests
     Dim asset = dal.Asset_DispatchOrderProcessing.Get(CInt(Scalar(_db, "SELECT AssetID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId))).Data.Rows(0)
     Assert.True(asset.Field(Of Boolean)("IsAssetDispatchOrderAvailableToProcess"))
     Assert.Equal(dispatchOrderId, asset.Field(Of Integer?)("DispatchOrderID"))
-    Assert.True(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 1, Nothing, "R1").Success)
+    Assert.True(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 1, Nothing, Nothing).Success)
     Dim pallet = dal.StockLocation_SuggestedDispatchPallet.Get(asset.Field(Of Integer)("AssetID"), dispatchOrderId).Data.Rows(0)
     Dim palletId = pallet.Field(Of Integer)("DispatchPalletStockLocationID")
     Dim pick = Function(layerName As String, palletName As String, id As Integer) dal.SalesOrderLine_DispatchLayerStockLocationID.Execute(layerName, palletName, Nothing, id, dispatchOrderId, Nothing, Nothing, Nothing, Nothing)
@@ -396,7 +396,8 @@ Public Class DispatchTests
   ''' <summary>
   ''' Pick Whole Stock Cage puts the cage's assets on the pallet's first layer, so Dispatch Pallet Details counts them there;
   ''' a pallet that does not exist is refused and leaves them to pick. Stock Cages for Picking names the handling unit the
-  ''' cage stands in and the place the unit stands in, and finds the cage by either.
+  ''' cage stands in and the place the unit stands in, and finds the cage by either. A new pallet is refused at a place that
+  ''' does not exist and stands in the place named, so that place's stocktake lists it.
   ''' </summary>
   <Fact>
   Public Sub WholeStockCagePickedOntoAPalletIsCountedOnItsLayer()
@@ -421,7 +422,11 @@ Public Class DispatchTests
       Dim listed = found.Data.Rows.Cast(Of DataRow)().Single()
       Assert.Equal((cage, unit, place), (listed.Field(Of String)("StockCageStockLocationName"), listed.Field(Of String)("HandlingUnitStockLocationName"), listed.Field(Of String)("StockLocationStockLocationName")))
     Next
-    Dim palletId = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 2, Nothing, Nothing).ReturnValue)
+    Assert.Contains("Stock Location/Handling Unit 'DWX-" & order.SalesOrderID & "' does not exist", dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 2, Nothing, "DWX-" & order.SalesOrderID).ErrorMessage)
+    Dim palletId = CInt(dal.StockLocation_AddDispatchPallet.Execute(dispatchOrderId, 2, Nothing, place).ReturnValue)
+    Dim stocktake = CInt(dal.StockTake.Save(1, Nothing, 1, Nothing).ReturnValue) ' the pallet stands in its place: the place's stocktake lists it
+    Dim line = CInt(dal.StocktakeStockLocation_StockLocation.Save(placeId, stocktake, Nothing).ReturnValue)
+    Assert.Contains("P" & palletId, dal.StocktakeItem_FullList.Get(False, False, line, Nothing, Nothing, stocktake, False, False).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("StockLocationName")))
 
     Assert.Contains("Dispatch Pallet 'P0' does not exist", dal.SalesOrderLine_DispatchPalletStockLocationID.Execute(dispatchOrderId, "P0", Nothing, CInt(cage.Substring(1))).ErrorMessage)
     Dim picked = dal.SalesOrderLine_DispatchPalletStockLocationID.Execute(dispatchOrderId, "P" & palletId, Nothing, CInt(cage.Substring(1)))

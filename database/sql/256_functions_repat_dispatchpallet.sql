@@ -274,10 +274,17 @@ CREATE FUNCTION dbo.usp_ProcessStockLocation_AddDispatchPallet(DispatchOrderID i
 LANGUAGE plpgsql AS $$
 DECLARE
     v_id integer;
+    v_parent dbo.stocklocation;
 BEGIN
-    INSERT INTO dbo.stocklocation AS s (stocklocationtypeid, dispatchorderid, layercount, locationid, parentstocklocationname, isactive,
-            stocklocationstatusid, addedtext, addeddatetime)
-    VALUES (8, $1, coalesce($2, 1), $3, $4, true, 10, to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'), localtimestamp)
+    IF nullif(btrim($4), '') IS NOT NULL THEN -- in the place or handling unit named, as Move Stock Item puts it there
+        SELECT * INTO v_parent FROM dbo.stocklocation s WHERE s.stocklocationid = dbo.stocklocation_parentid($4);
+    END IF;
+    INSERT INTO dbo.stocklocation AS s (stocklocationtypeid, dispatchorderid, layercount, locationid, parentstocklocationid, parentstocklocationname,
+            isparenthandlingunit, handlingunitstocklocationid, stocklocationstocklocationid, isactive, stocklocationstatusid, addedtext, addeddatetime)
+    VALUES (8, $1, coalesce($2, 1), $3, v_parent.stocklocationid, v_parent.stocklocationname, coalesce(v_parent.stocklocationtypeid = 7, false),
+            CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.stocklocationid END,
+            CASE WHEN v_parent.stocklocationtypeid = 7 THEN v_parent.parentstocklocationid ELSE v_parent.stocklocationid END,
+            true, 10, to_char(localtimestamp, 'DD/MM/YYYY HH24:MI'), localtimestamp)
     RETURNING s.stocklocationid INTO v_id;
     UPDATE dbo.stocklocation s SET stockcagestocklocationname = 'P' || v_id WHERE s.stocklocationid = v_id;
     INSERT INTO dbo.stocklocation (stocklocationtypeid, parentstocklocationid, dispatchpalletstocklocationid, dispatchorderid, locationid,
