@@ -96,7 +96,7 @@ Public Class DispatchTests
   ''' <summary>
   ''' Dispatch Approval lists the client's assets in stock on no dispatch order and not approved for destruction, with their
   ''' badge and label clients, stock item (its cage, by which the undo list is filtered too) and the manufacturer checked in with it;
-  ''' approved, an asset leaves that list for the Undo Dispatch Approval list, whose ticked row (Undo) takes it off again.
+  ''' approved, an asset leaves that list for the Undo Dispatch Approval list (only approved lines, not a picked one), whose ticked row (Undo) takes it off again.
   ''' The Owner filter and Approve All for Dispatch take the line's composite owner (check-in leaves its own owner empty), and
   ''' Approve All and Undo All by handling unit take the cage's handling unit, as the lists do (check-in leaves the line's empty).
   ''' </summary>
@@ -104,16 +104,17 @@ Public Class DispatchTests
   Public Sub DispatchApprovalListsFreeAssetsAndTheUndoListUndoesThem()
     Dim dal = OpenDataLayer(_db)
     Dim order = NewOrder(_db, "Dispatch approval " & Guid.NewGuid().ToString("N").Substring(0, 6))
-    Dim free = "DAF-" & order.SalesOrderID, doomed = "DAD-" & order.SalesOrderID
+    Dim free = "DAF-" & order.SalesOrderID, doomed = "DAD-" & order.SalesOrderID, picked = "DAP-" & order.SalesOrderID
     Dim unit = "H" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_BatchAddHandlingUnit(handlingunitcount => 1)"))
     Dim cage = "C" & CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_AddStockCage(layercount => 1, parentstocklocationname => @p0)", unit))
     Dim maker = "Maker " & order.SalesOrderID ' the line's manufacturer, chosen at check-in
     Dim makerId = CInt(dal.Manufacturer.Save(Nothing, maker, Nothing, Nothing, Nothing).ReturnValue)
     Assert.True(dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=free, BadgeClientID:=order.ClientID, LabelClientID:=order.ClientID, StockCageStockLocationName:=cage, StockLayerStockLocationName:="1", ManufacturerID:=makerId).Success)
-    CheckIn(dal, order.SalesOrderID, cage, doomed)
+    CheckIn(dal, order.SalesOrderID, cage, doomed, picked)
     Assert.True(dal.SalesOrder_CalcTotals.Execute(order.SalesOrderID, Nothing, Nothing, Nothing, False, Nothing).Success)
     Assert.True(dal.SalesOrderLine_ApproveAllForDestruction.Execute(AssetSerialNo:=doomed, SalesOrderID:=order.SalesOrderID, DestructionApprovedDate:=Date.Today).Success)
     Dim dispatchOrderId = NewDispatchOrder(dal, order.ClientID)
+    Scalar(_db, "UPDATE dbo.SalesOrderLine SET DispatchOrderID = @p0, DispatchApprovedStatusID = 2 WHERE AssetSerialNo = @p1", dispatchOrderId, picked)
     Dim listed = Function(owner As Integer?) dal.SalesOrderLine_DispatchApprovalList.Get(ConsignmentClientID:=order.ClientID, OwnerClientID:=owner, DispatchOrderID:=dispatchOrderId).Data.AsEnumerable().Select(Function(r) r.Field(Of String)("AssetSerialNo")).ToList()
     Assert.Equal({free}, listed(Nothing))
     ' by its owner: from the database, and from the list already read (the data layer filters it on its owner column)
@@ -132,13 +133,13 @@ Public Class DispatchTests
     Assert.Equal(cage, row.Field(Of String)("StockLocationName"))
     Dim undone = dal.SalesOrderLine_ApproveDispatch.Execute(lineId, dispatchOrderId, row.Field(Of Boolean?)("Undo").GetValueOrDefault())
     Assert.True(undone.Success, undone.ErrorMessage)
-    Assert.Equal(0L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)))
+    Assert.Equal(1L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)))
     Dim all = dal.SalesOrderLine_ApproveAllForDispatch.Execute(ConsignmentClientID:=order.ClientID, DispatchOrderID:=dispatchOrderId, OwnerClientID:=order.ClientID, HandlingUnitStockLocationName:=unit)
     Assert.True(all.Success, all.ErrorMessage)
     Assert.Equal(dispatchOrderId, CInt(Scalar(_db, "SELECT DispatchOrderID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", lineId)))
     Dim undoneAll = dal.SalesOrderLine_UndoApproveAllForDispatch.Execute(DispatchOrderID:=dispatchOrderId, HandlingUnitStockLocationName:=unit)
     Assert.True(undoneAll.Success, undoneAll.ErrorMessage)
-    Assert.Equal(0L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)))
+    Assert.Equal(1L, CLng(Scalar(_db, "SELECT count(*) FROM dbo.SalesOrderLine WHERE DispatchOrderID = @p0", dispatchOrderId)))
   End Sub
 
   ''' <summary>

@@ -24,8 +24,9 @@ LANGUAGE sql AS $$
     RETURNING c.destructioncertificateid
 $$;
 
--- (was generated) Silos/SalesOrderLine_UndoDispatchApprovalList: every line listed is one to undo, so its Undo is true
--- (the screen sends each ticked row's Undo to usp_ProcessSalesOrderLine_ApproveDispatch); each with its handling unit and
+-- (was generated) Silos/SalesOrderLine_UndoDispatchApprovalList: the Dispatch Approved lines (status 1, not yet picked), the
+-- ones whose approval can be undone, so its Undo is true (the screen sends each ticked row's Undo to
+-- usp_ProcessSalesOrderLine_ApproveDispatch, and Undo Dispatch (All) names their count); each with its handling unit and
 -- stock item (cage, its Stock Item Ref).
 CREATE TYPE dbo."usp_getsalesorderline_undodispatchapprovallist_row" AS ("assetid" integer, "assetmodelid" integer, "assetmodelname" text, "assetserialno" text, "assettypeid" integer, "assettypename" text, "dispatchapproveddate" date, "isinstorage" boolean, "isnotinstorage" boolean, "isselected" boolean, "locationid" integer, "locationname" text, "manufacturerid" integer, "manufacturername" text, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "dispatchorderid" integer, "dispatchapprovedbyuid" integer, "dispatchapproveddatetime" timestamp, "dispatchapproveduserinitials" text, "undo" boolean, "handlingunitstocklocationname" text, "repatassetdecisionid" integer, "repatassetdecisionname" text, "salesorderno" integer, "criticalfailurecategoryid" integer, "criticalfailurecategoryname" text, "consignmentclientid" integer, "consignmentclientname" text, "dispatchapprovedstatusname" text, "stocklocationfullname" text, "stocklocationname" text);
 CREATE FUNCTION dbo."usp_getsalesorderline_undodispatchapprovallist"("assetmodelid" integer DEFAULT NULL, "assetserialno" text DEFAULT NULL, "assettypeid" integer DEFAULT NULL, "dispatchapproveddate" date DEFAULT NULL, "isinstorage" boolean DEFAULT NULL, "isnotinstorage" boolean DEFAULT NULL, "locationid" integer DEFAULT NULL, "manufacturerid" integer DEFAULT NULL, "salesorderid" integer DEFAULT NULL, "dispatchorderid" integer DEFAULT NULL, "dispatchapprovedbyuid" integer DEFAULT NULL, "handlingunitstocklocationname" text DEFAULT NULL, "repatassetdecisionid" integer DEFAULT NULL, "criticalfailurecategoryid" integer DEFAULT NULL, "consignmentclientid" integer DEFAULT NULL, "stocklocationname" text DEFAULT NULL)
@@ -64,7 +65,7 @@ RETURNS SETOF dbo."usp_getsalesorderline_undodispatchapprovallist_row" LANGUAGE 
            t."stocklocationfullname",
            dbo.SalesOrderLine_StockCageName(t)
     FROM dbo."salesorderline" t
-    WHERE ($1 IS NULL OR t."assetmodelid" = $1)
+    WHERE t."dispatchapprovedstatusid" = 1 AND ($1 IS NULL OR t."assetmodelid" = $1)
       AND ($2 IS NULL OR upper(t."assetserialno") = upper($2))
       AND ($3 IS NULL OR t."assettypeid" = $3)
       AND ($4 IS NULL OR t."dispatchapproveddate" = $4)
