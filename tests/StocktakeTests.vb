@@ -152,12 +152,12 @@ Public Class StocktakeTests
 
     Dim units = New Integer?() {place, place, Nothing}.Select(Function(p) "H" & _dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, True, 1, p).ReturnValue).ToArray() ' the 3rd elsewhere
     Dim newCage = Function(u As String) "C" & _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1, ParentStockLocationName:=u).ReturnValue
-    Dim unit = units(0), cage = newCage(unit), cages = {newCage(unit), newCage(units(1)), newCage(units(2))}
+    Dim unit = units(0), cage = newCage(unit), cages = {newCage(unit), newCage(units(1)), newCage(units(2))}, stray = newCage(Nothing)
     Dim stocktake = CInt(_dal.StockTake.Save(1, Nothing, 1, Nothing).ReturnValue)
     Dim line = CInt(_dal.StocktakeStockLocation_StockLocation.Save(place, stocktake, Nothing).ReturnValue)
     Dim add = OpenDialog(Of StocktakeItem.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(StocktakeItem.Editor.Configuration), New StocktakeItem.Editor.SpawnParameters With {.StocktakeID = stocktake, .StocktakeStockLocationID = line}))
-    For Each item In {unit, cage, units(2)} ' typed and the box left: its look-up, then Save
-      Assert.Equal(If(item = units(2), "Unexpected", "Expected"), Ui.OnUI(_form, Function()
+    For Each item In {unit, cage, units(1), stray, units(2)} ' typed and the box left: its look-up, then Save
+      Assert.Equal(If(item = units(2) OrElse item = stray, "Unexpected", "Expected"), Ui.OnUI(_form, Function()
                                                 Dim box = add.StockLocationNameTextBox.Controls(0)
                                                 box.Focus()
                                                 box.Text = item
@@ -168,6 +168,16 @@ Public Class StocktakeTests
     Next
     Assert.Equal(units(2), add.ParentHandlingUnitStockLocationNameTextBox.Value)
     CloseDialog()
+    ' X and Save on Add Stocktake Items take back the scans of units(1) (Pending again, its cage Pending In Pending HU) and stray (gone)
+    Dim itemsScreen = OpenScreen(Of StocktakeItem.Details.Fields)(GetType(StocktakeItem.Details.Configuration), New StocktakeItem.Details.SpawnParameters With {.StocktakeID = stocktake, .StocktakeStockLocationID = line})
+    Dim view = Ui.OnUI(_form, Function() Ui.Descendants(itemsScreen.StocktakeItemGrid).OfType(Of DataGridView)().First())
+    For Each item In {units(1), stray}
+      _form.BeginInvoke(New Action(Sub()
+                                     view.CurrentCell = view.Rows.Cast(Of DataGridViewRow)().Single(Function(r) item.Equals(r.Cells(Silos.StocktakeItem_FullList.Fields.STOCKLOCATIONNAME).Value)).Cells("STOCKTAKEITEMGRID_DELETEBUTTON")
+                                     GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New DataGridViewCellEventArgs(view.CurrentCell.ColumnIndex, view.CurrentCell.RowIndex)})
+                                   End Sub))
+    Next
+    Assert.Null(Press(itemsScreen.StocktakeItemSaveButton))
     _dal.ExpireAllCache()
     Dim counts = _dal.StocktakeStockLocation_StocktakeItemCount.Get(line).Data.Rows(0)
     Assert.Equal({1, 1, 0, 1, 1, 1, 1}, {Silos.StocktakeStockLocation_StocktakeItemCount.Fields.EXPECTEDHANDLINGUNITCOUNT, Silos.StocktakeStockLocation_StocktakeItemCount.Fields.EXPECTEDSTOCKCAGECOUNT,

@@ -3163,14 +3163,6 @@ $$;
 -- StocktakeType
 -- ----------------------------------------------------------------------------------------------------
 
--- Silos/StocktakeItem
-CREATE FUNCTION dbo."usp_deletestocktakeitem"("stocktakeitemid" integer DEFAULT NULL)
-RETURNS void LANGUAGE plpgsql AS $$
-#variable_conflict use_column
-BEGIN
-    DELETE FROM dbo."stocktakeitem" t WHERE t."stocktakeitemid" = $1;
-END $$;
-
 -- ----------------------------------------------------------------------------------------------------
 -- TemplateFile
 -- ----------------------------------------------------------------------------------------------------

@@ -215,6 +215,35 @@ BEGIN
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
 END $$;
 
+-- X on a scanned stock item of a place takes its scan back. A row the place put on (expected in the place, or in a unit
+-- the place put on) is pending again: Pending, or Pending In Pending HU while its unit is pending; a unit's cages its scan
+-- made Pending are Pending In Pending HU again. A cage expected in an unexpected unit scanned there is Pending In
+-- Unexpected HU again. Any other row was added by the scan and goes, a unit's with the cages it brought.
+CREATE FUNCTION dbo.usp_deletestocktakeitem(stocktakeitemid integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE i dbo.stocktakeitem; l dbo.stocktakestocklocation; u dbo.stocktakeitem; v_status integer;
+BEGIN
+    SELECT * INTO i FROM dbo.stocktakeitem x WHERE x.stocktakeitemid = $1;
+    SELECT * INTO l FROM dbo.stocktakestocklocation x WHERE x.stocktakestocklocationid = i.stocktakestocklocationid;
+    SELECT * INTO u FROM dbo.stocktakeitem x -- the row of the unit it was expected in
+    WHERE x.stocktakestocklocationid = i.stocktakestocklocationid AND x.ishandlingunit AND x.stocklocationname = i.expectedstocklocationstocklocationfullname;
+    v_status := CASE WHEN i.expectedstocklocationstocklocationfullname = l.stocklocationname THEN 6
+                     WHEN u.expectedstocklocationstocklocationfullname = l.stocklocationname THEN CASE WHEN u.stocktakeitemstatusid = 6 THEN 12 ELSE 6 END
+                     WHEN u.stocktakeitemid IS NOT NULL THEN 8 END;
+    IF v_status IS NULL THEN
+        DELETE FROM dbo.stocktakeitem x WHERE x.stocktakeitemid = $1 OR (i.ishandlingunit AND x.stocktakestocklocationid = i.stocktakestocklocationid
+            AND x.stocktakeitemstatusid = 8 AND upper(x.parenthandlingunitstocklocationname) = upper(i.stocklocationname));
+    ELSE
+        UPDATE dbo.stocktakeitem x SET stocktakeitemstatusid = v_status, parenthandlingunitstocklocationname = u.stocklocationname,
+            addeddatetime = NULL, addedbyuserinitials = NULL, canbedeleted = false
+        WHERE x.stocktakeitemid = $1;
+        UPDATE dbo.stocktakeitem x SET stocktakeitemstatusid = 12
+        WHERE i.ishandlingunit AND x.stocktakestocklocationid = i.stocktakestocklocationid AND x.stocktakeitemstatusid = 6
+          AND upper(x.parenthandlingunitstocklocationname) = upper(i.stocklocationname);
+    END IF;
+    PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
+END $$;
+
 -- Completes a cage (or place) of the stocktake: what is still pending is Missing when the answer is Yes (a place's
 -- cages pending in a pending unit Missing In Missing HU, in an unexpected unit Missing From Unexpected HU).
 CREATE FUNCTION dbo.usp_ProcessStocktakeStockLocation_Complete(stocktakestocklocationid integer DEFAULT NULL, ynanswerid integer DEFAULT NULL)

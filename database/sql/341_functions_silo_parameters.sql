@@ -275,7 +275,7 @@ CREATE TYPE dbo."usp_getstocktakeitem_fulllist_row" AS ("addeddatetime" timestam
 CREATE FUNCTION dbo."usp_getstocktakeitem_fulllist"("iscurrentuser" boolean DEFAULT NULL, "isrecent" boolean DEFAULT NULL, "stocktakestocklocationid" integer DEFAULT NULL, "parenthandlingunitstocklocationname" text DEFAULT NULL, "stocktakeitemstatusid" integer DEFAULT NULL, "stocktakeid" integer DEFAULT NULL, "isallnotpending" boolean DEFAULT NULL, "isallpending" boolean DEFAULT NULL)
 RETURNS SETOF dbo."usp_getstocktakeitem_fulllist_row" LANGUAGE sql STABLE AS $$
     SELECT t."addeddatetime",
-           t."compositestocktakeitemid",
+           t."stocktakeitemid", -- the grid's key
            t."dispatchpalletstocklocationid",
            t."handlingunitstocklocationid",
            coalesce(t."addedbyuserinitials" = dbo.fn_CurrentUserInitials(), false), -- scanned by the user, and among the ten last scanned
