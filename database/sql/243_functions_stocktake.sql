@@ -104,10 +104,12 @@ BEGIN
         RAISE EXCEPTION '*Stock Location % does not exist', $1;
     END IF;
     INSERT INTO dbo.stocktakeitem (stocktakestocklocationid, stocktakeid, stocklocationname, stocktakeitemstatusid, isstockcage,
-            ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname)
+            ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname,
+            stockcagestocklocationid, handlingunitstocklocationid, dispatchpalletstocklocationid)
     SELECT usp_SaveStocktakeStockLocation_StockLocation.stocktakestocklocationid, $2, i.stocklocationname, CASE WHEN h.stocklocationid = $1 THEN 6 ELSE 12 END,
            i.stocklocationtypeid = 3, i.stocklocationtypeid = 7, i.stocklocationtypeid = 8, i.stocklocationtypeid <> 2, dbo.stocklocation_fullname(h.stocklocationid),
-           CASE WHEN h.stocklocationid <> $1 THEN h.stocklocationname END
+           CASE WHEN h.stocklocationid <> $1 THEN h.stocklocationname END, CASE WHEN i.stocklocationtypeid = 3 THEN i.stocklocationid END,
+           CASE WHEN i.stocklocationtypeid = 7 THEN i.stocklocationid END, CASE WHEN i.stocklocationtypeid = 8 THEN i.stocklocationid END
     FROM dbo.stocklocation i JOIN dbo.stocklocation h ON h.stocklocationid = i.parentstocklocationid
     WHERE i.stocklocationtypeid IN (2, 3, 7, 8)
       AND (h.stocklocationid = $1 OR (i.stocklocationtypeid = 3 AND h.stocklocationtypeid = 7 AND h.parentstocklocationid = $1));
@@ -198,6 +200,7 @@ BEGIN
         isstockcage = s.stocklocationtypeid = 3, ishandlingunit = s.stocklocationtypeid = 7, isdispatchpallet = s.stocklocationtypeid = 8,
         isnotdeliverypallet = s.stocklocationtypeid <> 2, stockcagestocklocationid = CASE WHEN s.stocklocationtypeid = 3 THEN s.stocklocationid END,
         handlingunitstocklocationid = CASE WHEN s.stocklocationtypeid = 7 THEN s.stocklocationid END,
+        dispatchpalletstocklocationid = CASE WHEN s.stocklocationtypeid = 8 THEN s.stocklocationid END,
         addeddatetime = localtimestamp, canbedeleted = true,
         addedbyuserinitials = dbo.fn_CurrentUserInitials(),
         expectedstocklocationstocklocationfullname = coalesce(i.expectedstocklocationstocklocationfullname, dbo.stocklocation_fullname(s.parentstocklocationid))
@@ -206,8 +209,10 @@ BEGIN
         UPDATE dbo.stocktakeitem i SET stocktakeitemstatusid = 6
         WHERE i.stocktakestocklocationid = $3 AND i.stocktakeitemstatusid = 12 AND upper(i.parenthandlingunitstocklocationname) = upper(s.stocklocationname);
         INSERT INTO dbo.stocktakeitem (stocktakestocklocationid, stocktakeid, stocklocationname, stocktakeitemstatusid, isstockcage,
-                ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname)
-        SELECT $3, l.stocktakeid, c.stocklocationname, 8, true, false, false, true, dbo.stocklocation_fullname(s.stocklocationid), s.stocklocationname
+                ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname,
+                stockcagestocklocationid)
+        SELECT $3, l.stocktakeid, c.stocklocationname, 8, true, false, false, true, dbo.stocklocation_fullname(s.stocklocationid), s.stocklocationname,
+               c.stocklocationid
         FROM dbo.stocklocation c
         WHERE c.parentstocklocationid = s.stocklocationid AND c.stocklocationtypeid = 3 AND s.parentstocklocationid IS DISTINCT FROM l.stocklocationid
           AND NOT EXISTS (SELECT 1 FROM dbo.stocktakeitem x WHERE x.stocktakestocklocationid = $3 AND upper(x.stocklocationname) = upper(c.stocklocationname));
