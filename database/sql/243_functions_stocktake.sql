@@ -104,10 +104,12 @@ BEGIN
         RAISE EXCEPTION '*Stock Location % does not exist', $1;
     END IF;
     INSERT INTO dbo.stocktakeitem (stocktakestocklocationid, stocktakeid, stocklocationname, stocktakeitemstatusid, isstockcage,
-            ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname)
+            ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname,
+            stockcagestocklocationid, handlingunitstocklocationid, dispatchpalletstocklocationid)
     SELECT usp_SaveStocktakeStockLocation_StockLocation.stocktakestocklocationid, $2, i.stocklocationname, CASE WHEN h.stocklocationid = $1 THEN 6 ELSE 12 END,
            i.stocklocationtypeid = 3, i.stocklocationtypeid = 7, i.stocklocationtypeid = 8, i.stocklocationtypeid <> 2, dbo.stocklocation_fullname(h.stocklocationid),
-           CASE WHEN h.stocklocationid <> $1 THEN h.stocklocationname END
+           CASE WHEN h.stocklocationid <> $1 THEN h.stocklocationname END, CASE WHEN i.stocklocationtypeid = 3 THEN i.stocklocationid END,
+           CASE WHEN i.stocklocationtypeid = 7 THEN i.stocklocationid END, CASE WHEN i.stocklocationtypeid = 8 THEN i.stocklocationid END
     FROM dbo.stocklocation i JOIN dbo.stocklocation h ON h.stocklocationid = i.parentstocklocationid
     WHERE i.stocklocationtypeid IN (2, 3, 7, 8)
       AND (h.stocklocationid = $1 OR (i.stocklocationtypeid = 3 AND h.stocklocationtypeid = 7 AND h.parentstocklocationid = $1));
@@ -198,6 +200,7 @@ BEGIN
         isstockcage = s.stocklocationtypeid = 3, ishandlingunit = s.stocklocationtypeid = 7, isdispatchpallet = s.stocklocationtypeid = 8,
         isnotdeliverypallet = s.stocklocationtypeid <> 2, stockcagestocklocationid = CASE WHEN s.stocklocationtypeid = 3 THEN s.stocklocationid END,
         handlingunitstocklocationid = CASE WHEN s.stocklocationtypeid = 7 THEN s.stocklocationid END,
+        dispatchpalletstocklocationid = CASE WHEN s.stocklocationtypeid = 8 THEN s.stocklocationid END,
         addeddatetime = localtimestamp, canbedeleted = true,
         addedbyuserinitials = dbo.fn_CurrentUserInitials(),
         expectedstocklocationstocklocationfullname = coalesce(i.expectedstocklocationstocklocationfullname, dbo.stocklocation_fullname(s.parentstocklocationid))
@@ -206,11 +209,42 @@ BEGIN
         UPDATE dbo.stocktakeitem i SET stocktakeitemstatusid = 6
         WHERE i.stocktakestocklocationid = $3 AND i.stocktakeitemstatusid = 12 AND upper(i.parenthandlingunitstocklocationname) = upper(s.stocklocationname);
         INSERT INTO dbo.stocktakeitem (stocktakestocklocationid, stocktakeid, stocklocationname, stocktakeitemstatusid, isstockcage,
-                ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname)
-        SELECT $3, l.stocktakeid, c.stocklocationname, 8, true, false, false, true, dbo.stocklocation_fullname(s.stocklocationid), s.stocklocationname
+                ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname,
+                stockcagestocklocationid)
+        SELECT $3, l.stocktakeid, c.stocklocationname, 8, true, false, false, true, dbo.stocklocation_fullname(s.stocklocationid), s.stocklocationname,
+               c.stocklocationid
         FROM dbo.stocklocation c
         WHERE c.parentstocklocationid = s.stocklocationid AND c.stocklocationtypeid = 3 AND s.parentstocklocationid IS DISTINCT FROM l.stocklocationid
           AND NOT EXISTS (SELECT 1 FROM dbo.stocktakeitem x WHERE x.stocktakestocklocationid = $3 AND upper(x.stocklocationname) = upper(c.stocklocationname));
+    END IF;
+    PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
+END $$;
+
+-- X on a scanned stock item of a place takes its scan back. A row the place put on (expected in the place, or in a unit
+-- the place put on) is pending again: Pending, or Pending In Pending HU while its unit is pending; a unit's cages its scan
+-- made Pending are Pending In Pending HU again. A cage expected in an unexpected unit scanned there is Pending In
+-- Unexpected HU again. Any other row was added by the scan and goes, a unit's with the cages it brought.
+CREATE FUNCTION dbo.usp_deletestocktakeitem(stocktakeitemid integer DEFAULT NULL)
+RETURNS void LANGUAGE plpgsql AS $$
+DECLARE i dbo.stocktakeitem; l dbo.stocktakestocklocation; u dbo.stocktakeitem; v_status integer;
+BEGIN
+    SELECT * INTO i FROM dbo.stocktakeitem x WHERE x.stocktakeitemid = $1;
+    SELECT * INTO l FROM dbo.stocktakestocklocation x WHERE x.stocktakestocklocationid = i.stocktakestocklocationid;
+    SELECT * INTO u FROM dbo.stocktakeitem x -- the row of the unit it was expected in
+    WHERE x.stocktakestocklocationid = i.stocktakestocklocationid AND x.ishandlingunit AND x.stocklocationname = i.expectedstocklocationstocklocationfullname;
+    v_status := CASE WHEN i.expectedstocklocationstocklocationfullname = l.stocklocationname THEN 6
+                     WHEN u.expectedstocklocationstocklocationfullname = l.stocklocationname THEN CASE WHEN u.stocktakeitemstatusid = 6 THEN 12 ELSE 6 END
+                     WHEN u.stocktakeitemid IS NOT NULL THEN 8 END;
+    IF v_status IS NULL THEN
+        DELETE FROM dbo.stocktakeitem x WHERE x.stocktakeitemid = $1 OR (i.ishandlingunit AND x.stocktakestocklocationid = i.stocktakestocklocationid
+            AND x.stocktakeitemstatusid = 8 AND upper(x.parenthandlingunitstocklocationname) = upper(i.stocklocationname));
+    ELSE
+        UPDATE dbo.stocktakeitem x SET stocktakeitemstatusid = v_status, parenthandlingunitstocklocationname = u.stocklocationname,
+            addeddatetime = NULL, addedbyuserinitials = NULL, canbedeleted = false
+        WHERE x.stocktakeitemid = $1;
+        UPDATE dbo.stocktakeitem x SET stocktakeitemstatusid = 12
+        WHERE i.ishandlingunit AND x.stocktakestocklocationid = i.stocktakestocklocationid AND x.stocktakeitemstatusid = 6
+          AND upper(x.parenthandlingunitstocklocationname) = upper(i.stocklocationname);
     END IF;
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
 END $$;
