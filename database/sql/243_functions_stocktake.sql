@@ -240,7 +240,7 @@ BEGIN
             AND x.stocktakeitemstatusid = 8 AND upper(x.parenthandlingunitstocklocationname) = upper(i.stocklocationname));
     ELSE
         UPDATE dbo.stocktakeitem x SET stocktakeitemstatusid = v_status, parenthandlingunitstocklocationname = u.stocklocationname,
-            addeddatetime = NULL, addedbyuserinitials = NULL, canbedeleted = false
+            stocklocationtypename = NULL, addeddatetime = NULL, addedbyuserinitials = NULL, canbedeleted = false
         WHERE x.stocktakeitemid = $1;
         UPDATE dbo.stocktakeitem x SET stocktakeitemstatusid = 12
         WHERE i.ishandlingunit AND x.stocktakestocklocationid = i.stocktakestocklocationid AND x.stocktakeitemstatusid = 6
