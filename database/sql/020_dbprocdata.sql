@@ -1,6 +1,6 @@
 -- DBProcData: one row per stored procedure the code names (002 Constants/Enums.vb, Enum DBProcData:
 -- each member is a procedure name and its ProcID). QueryTimeout, CacheExpiryMins and MaxRows stay NULL,
--- so AppDBService uses its defaults (30 s, 900 min, no row limit) until a row sets its own (one does, below).
+-- so AppDBService uses its defaults (30 s, 900 min, no row limit) until a row sets its own (two do, below).
 INSERT INTO dbo.DBProcData (ProcID, ProcName) VALUES
     (16046, 'usp_Admin_ProcessDatabaseBackup'),
     (16047, 'usp_Admin_ProcessRefreshIndexes'),
@@ -925,3 +925,6 @@ ON CONFLICT (ProcID) DO NOTHING;
 -- A certificate of destruction gets its files from job 195 in the scheduler, after the program that signed it has
 -- read it: usp_GetDestructionCertificate is not kept in the program's cache, so its details show them once reopened.
 UPDATE dbo.DBProcData SET CacheExpiryMins = 0 WHERE ProcID = 19101;
+-- The statements list's rows are made and changed by the scheduler's jobs (Generate General Statement(s), the e-mailer,
+-- Refresh Client Invoice), not by the program that lists them: usp_GetClientInvoice_List is not kept in its cache either.
+UPDATE dbo.DBProcData SET CacheExpiryMins = 0 WHERE ProcID = 21697;

@@ -85,8 +85,8 @@ CREATE FUNCTION dbo.usp_SaveStocktakeStockLocation_DispatchPallet(stocklocationn
         INOUT stocktakestocklocationid integer DEFAULT NULL)
 LANGUAGE sql AS $$ SELECT dbo.stocktake_addstockitem($2, $1, 8) $$;
 
--- Puts a warehouse place on a stocktake; the stock items standing in it are expected there (Pending), the cages of its
--- handling units Pending In Pending HU (12), with their unit as parent.
+-- Puts a warehouse place on a stocktake; the stock items standing in it are expected there (Pending), the cages and
+-- dispatch pallets of its handling units Pending In Pending HU (12), with their unit as parent.
 CREATE FUNCTION dbo.usp_SaveStocktakeStockLocation_StockLocation(stocklocationid integer DEFAULT NULL, stocktakeid integer DEFAULT NULL,
         INOUT stocktakestocklocationid integer DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -112,7 +112,7 @@ BEGIN
            CASE WHEN i.stocklocationtypeid = 7 THEN i.stocklocationid END, CASE WHEN i.stocklocationtypeid = 8 THEN i.stocklocationid END
     FROM dbo.stocklocation i JOIN dbo.stocklocation h ON h.stocklocationid = i.parentstocklocationid
     WHERE i.stocklocationtypeid IN (2, 3, 7, 8)
-      AND (h.stocklocationid = $1 OR (i.stocklocationtypeid = 3 AND h.stocklocationtypeid = 7 AND h.parentstocklocationid = $1));
+      AND (h.stocklocationid = $1 OR (i.stocklocationtypeid IN (3, 8) AND h.stocklocationtypeid = 7 AND h.parentstocklocationid = $1));
     PERFORM dbo.usp_ProcessStocktake_CalcTotals($2);
 END $$;
 
@@ -169,8 +169,8 @@ END $$;
 
 -- A stock item (cage, handling unit, pallet) scanned in a warehouse place of the stocktake, in the handling unit given:
 -- Expected if it stands there (a cage in its own unit standing there), else Expected In Different HU, Expected In
--- Unexpected HU or Unexpected, as dbo.stocktakeitem_statusid (240) gives it. A unit's cages are then Pending where it
--- stands there, else they come on as Pending In Unexpected HU.
+-- Unexpected HU or Unexpected, as dbo.stocktakeitem_statusid (240) gives it. A unit's cages and dispatch pallets are then
+-- Pending where it stands there, else they come on as Pending In Unexpected HU.
 CREATE FUNCTION dbo.usp_SaveStocktakeItem(stocklocationname text DEFAULT NULL, INOUT stocktakeitemid integer DEFAULT NULL,
         stocktakestocklocationid integer DEFAULT NULL, parenthandlingunitstocklocationname text DEFAULT NULL)
 LANGUAGE plpgsql AS $$
@@ -210,11 +210,12 @@ BEGIN
         WHERE i.stocktakestocklocationid = $3 AND i.stocktakeitemstatusid = 12 AND upper(i.parenthandlingunitstocklocationname) = upper(s.stocklocationname);
         INSERT INTO dbo.stocktakeitem (stocktakestocklocationid, stocktakeid, stocklocationname, stocktakeitemstatusid, isstockcage,
                 ishandlingunit, isdispatchpallet, isnotdeliverypallet, expectedstocklocationstocklocationfullname, parenthandlingunitstocklocationname,
-                stockcagestocklocationid)
-        SELECT $3, l.stocktakeid, c.stocklocationname, 8, true, false, false, true, dbo.stocklocation_fullname(s.stocklocationid), s.stocklocationname,
-               c.stocklocationid
+                stockcagestocklocationid, dispatchpalletstocklocationid)
+        SELECT $3, l.stocktakeid, c.stocklocationname, 8, c.stocklocationtypeid = 3, false, c.stocklocationtypeid = 8, true,
+               dbo.stocklocation_fullname(s.stocklocationid), s.stocklocationname,
+               CASE WHEN c.stocklocationtypeid = 3 THEN c.stocklocationid END, CASE WHEN c.stocklocationtypeid = 8 THEN c.stocklocationid END
         FROM dbo.stocklocation c
-        WHERE c.parentstocklocationid = s.stocklocationid AND c.stocklocationtypeid = 3 AND s.parentstocklocationid IS DISTINCT FROM l.stocklocationid
+        WHERE c.parentstocklocationid = s.stocklocationid AND c.stocklocationtypeid IN (3, 8) AND s.parentstocklocationid IS DISTINCT FROM l.stocklocationid
           AND NOT EXISTS (SELECT 1 FROM dbo.stocktakeitem x WHERE x.stocktakestocklocationid = $3 AND upper(x.stocklocationname) = upper(c.stocklocationname));
     END IF;
     PERFORM dbo.usp_ProcessStocktake_CalcTotals(l.stocktakeid);
@@ -223,7 +224,7 @@ END $$;
 -- X on a scanned stock item of a place takes its scan back. A row the place put on (expected in the place, or in a unit
 -- the place put on) is pending again: Pending, or Pending In Pending HU while its unit is pending; a unit's cages its scan
 -- made Pending are Pending In Pending HU again. A cage expected in an unexpected unit scanned there is Pending In
--- Unexpected HU again. Any other row was added by the scan and goes, a unit's with the cages it brought.
+-- Unexpected HU again. Any other row was added by the scan and goes, a unit's with the items it brought, scanned or not.
 CREATE FUNCTION dbo.usp_deletestocktakeitem(stocktakeitemid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE i dbo.stocktakeitem; l dbo.stocktakestocklocation; u dbo.stocktakeitem; v_status integer;
@@ -237,7 +238,7 @@ BEGIN
                      WHEN u.stocktakeitemid IS NOT NULL THEN 8 END;
     IF v_status IS NULL THEN
         DELETE FROM dbo.stocktakeitem x WHERE x.stocktakeitemid = $1 OR (i.ishandlingunit AND x.stocktakestocklocationid = i.stocktakestocklocationid
-            AND x.stocktakeitemstatusid = 8 AND upper(x.parenthandlingunitstocklocationname) = upper(i.stocklocationname));
+            AND x.stocktakeitemstatusid IN (8, 9) AND upper(x.parenthandlingunitstocklocationname) = upper(i.stocklocationname));
     ELSE
         UPDATE dbo.stocktakeitem x SET stocktakeitemstatusid = v_status, parenthandlingunitstocklocationname = u.stocklocationname,
             stocklocationtypename = NULL, addeddatetime = NULL, addedbyuserinitials = NULL, canbedeleted = false

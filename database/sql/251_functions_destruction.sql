@@ -338,7 +338,7 @@ DECLARE
     v_user text;
     v_image bytea;
 BEGIN
-    SELECT coalesce(u.userdisplayname, u.username), u.signatureimage INTO v_user, v_image FROM dbo.dbuser u
+    SELECT coalesce(u.userdisplayname, u.displayname, u.username), u.signatureimage INTO v_user, v_image FROM dbo.dbuser u
     WHERE lower('galroren_' || u.username) = lower(session_user) LIMIT 1;
     IF v_image IS NULL THEN
         RAISE EXCEPTION '*Your user has no signature image to sign with';
