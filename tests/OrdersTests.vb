@@ -328,7 +328,7 @@ Public Class OrdersTests
 
     Dim sign = Function() dal.DestructionCertificate_Sign.Execute(Nothing, Nothing, Nothing, Nothing, Nothing, id)
     Assert.Equal("*Your user has no signature image to sign with", sign().ErrorMessage)
-    ' The signer's signature image as Users' Select Signature Image reads it (ImageHelper).
+    ' The signer's signature image as Users' Select Signature Image reads it (ImageHelper), and a Display Name, saved as Users' Save does.
     Dim picked = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".png")
     Using image As New System.Drawing.Bitmap(20, 10)
       image.Save(picked, System.Drawing.Imaging.ImageFormat.Png)
@@ -336,9 +336,11 @@ Public Class OrdersTests
     Dim reader As New GALROREN.Common.Helpers.ImageHelper
     Dim signature = reader.CreateImage(picked)
     Assert.True(signature IsNot Nothing, reader.ErrorMessage)
-    Scalar(_db, "UPDATE dbo.DBUser SET SignatureImage = @p0 WHERE UserName = @p1", signature, DatabaseFixture.User)
+    Dim userId = CInt(Scalar(_db, "SELECT DBUserID FROM dbo.DBUser WHERE UserName = @p0", DatabaseFixture.User))
+    Assert.True(dal.DBUser.Save(userId, "Sue Signer", DatabaseFixture.User & "@localhost", True, Nothing, "DA", DatabaseFixture.User, 1, False, Nothing, Nothing, False, False, signature, False, False).Success)
     Dim signed = sign()
     Assert.True(signed.Success, signed.ErrorMessage)
+    Assert.Equal("Sue Signer", dal.DestructionCertificate.Get(id).Data.Rows(0).Field(Of String)(GALROREN.Common.DAL.Silos.DestructionCertificate.Fields.SIGNEDBYUSERDISPLAYNAME))
     Dim status = Function() CInt(Scalar(_db, "SELECT DestructionCertificateStatusID FROM dbo.DestructionCertificate WHERE DestructionCertificateID = @p0", id))
     Assert.Equal(2, status())
     Assert.True(CLng(Scalar(_db, "SELECT count(*) FROM dbo.DBScheduleJobQueue q JOIN dbo.DBScheduleJob j USING (JobID) WHERE j.JobDefID = 195")) > 0)
