@@ -272,8 +272,7 @@ Public Class InvoicingTests
     Assert.Empty(statements(1, Date.Today.AddDays(1))) ' its period starts today
     Assert.Empty(statements(3, Nothing))
 
-    Assert.True(dal.ClientInvoice_AddSeparate.Execute(separate, Nothing).Success)
-    dal.ExpireAllCache()
+    Scalar(_db, "SELECT dbo.usp_ProcessClientInvoice_AddSeparate(@p0)", separate) ' made outside the program, as a scheduler job makes statements: the list's next Filter shows it
     Assert.Equal("Separate", statements(3, Nothing).Single().Field(Of String)("CLIENTINVOICEGROUPTYPENAME"))
     Dim activity = dal.ClientInvoiceLine_ReportList.Get(Date.Today).Data.AsEnumerable().Single(Function(r) r.Field(Of String)("ASSETSERIALNO") = "GEN-1" AndAlso r.Field(Of String)("CONSIGNMENTCLIENTNAME") = "General client")
     Assert.Equal("Coventry", activity.Field(Of String)("LOCATIONNAME"))
