@@ -141,7 +141,8 @@ Public Class StocktakeTests
   ''' Add Stock Item shows a known item's status before Save, and a cage scanned in its handling unit (the unit scanned first,
   ''' so it is the parent) is Expected, as the completion counts it. The cages of the place's units come on Pending In Pending HU,
   ''' Pending once their unit is scanned, those of a unit scanned there from elsewhere Pending In Unexpected HU; completion with
-  ''' Yes makes them Missing, Missing In Missing HU and Missing From Unexpected HU, as Stocktake Details counts them.</summary>
+  ''' Yes makes them Missing, Missing In Missing HU and Missing From Unexpected HU, as Stocktake Details counts them. A dispatch pallet
+  ''' in a unit comes on as its cages do, and X takes its scan back; X on an unexpected unit takes back its cages, scanned or not.</summary>
   <Fact>
   Public Sub StockLocationStocktakeIsOfferedTheLocationsPlaces()
     Dim rack = "RACK-" & Guid.NewGuid().ToString("N").Substring(0, 6)
@@ -150,14 +151,21 @@ Public Class StocktakeTests
     Dim places = _dal.StockLocation_StockLocationList.Get(False, 1, Nothing, True, Nothing, Nothing).Data
     Assert.Contains(rack, places.AsEnumerable().Select(Function(r) r.Field(Of String)(Silos.StockLocation_StockLocationList.Fields.STOCKLOCATIONNAME)))
 
-    Dim units = New Integer?() {place, place, Nothing}.Select(Function(p) "H" & _dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, True, 1, p).ReturnValue).ToArray() ' the 3rd elsewhere
+    Dim units = New Integer?() {place, place, Nothing, Nothing}.Select(Function(p) "H" & _dal.StockLocation_BatchAddHandlingUnit.Execute(Nothing, 1, True, 1, p).ReturnValue).ToArray() ' the 3rd and 4th elsewhere
     Dim newCage = Function(u As String) "C" & _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1, ParentStockLocationName:=u).ReturnValue
     Dim unit = units(0), cage = newCage(unit), cages = {newCage(unit), newCage(units(1)), newCage(units(2))}, stray = newCage(Nothing)
+    Dim lost = {units(3), newCage(units(3)), newCage(units(3))}, pallet = "P" & _dal.StockLocation_AddDispatchPallet.Execute(Nothing, 1, 1, unit).ReturnValue
     Dim stocktake = CInt(_dal.StockTake.Save(1, Nothing, 1, Nothing).ReturnValue)
     Dim line = CInt(_dal.StocktakeStockLocation_StockLocation.Save(place, stocktake, Nothing).ReturnValue)
+    Dim statusOf = Function(names As String())
+                     _dal.ExpireAllCache()
+                     Dim rows = _dal.StocktakeItem_FullList.Get(False, False, line, Nothing, Nothing, stocktake, False, False).Data.AsEnumerable()
+                     Return names.Select(Function(c) rows.SingleOrDefault(Function(r) r.Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKLOCATIONNAME) = c)?.Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKTAKEITEMSTATUSNAME)).ToArray()
+                   End Function
+    Dim seen = statusOf({pallet}).ToList() ' the pallet's status before each scan and after
     Dim add = OpenDialog(Of StocktakeItem.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(StocktakeItem.Editor.Configuration), New StocktakeItem.Editor.SpawnParameters With {.StocktakeID = stocktake, .StocktakeStockLocationID = line}))
-    For Each item In {unit, cage, units(1), stray, units(2)} ' typed and the box left: its look-up, then Save
-      Assert.Equal(If(item = units(2) OrElse item = stray, "Unexpected", "Expected"), Ui.OnUI(_form, Function()
+    For Each item In {unit, cage, pallet, units(1), stray, lost(0), lost(1), units(2)} ' typed and the box left: its look-up, then Save
+      Assert.Equal(If(item = lost(1), "Expected In Unexpected HU", If({units(2), stray, lost(0)}.Contains(item), "Unexpected", "Expected")), Ui.OnUI(_form, Function()
                                                 Dim box = add.StockLocationNameTextBox.Controls(0)
                                                 box.Focus()
                                                 box.Text = item
@@ -165,20 +173,22 @@ Public Class StocktakeTests
                                                 Return CStr(add.StocktakeItemStatusNameTextBox.Value)
                                               End Function))
       Assert.Null(Press(add.MainSaveButton))
+      seen.AddRange(statusOf({pallet}))
     Next
     Assert.Equal(units(2), add.ParentHandlingUnitStockLocationNameTextBox.Value)
     CloseDialog()
-    ' X and Save on Add Stocktake Items take back the scans of units(1) (Pending again, its cage Pending In Pending HU) and stray (gone)
+    Assert.Equal({"Pending In Pending HU", "Pending", "Expected"}, seen.Distinct())
+    ' X and Save on Add Stocktake Items take back the scans of units(1) (Pending again, its cage Pending In Pending HU), stray and lost(0) (gone, with its cages) and pallet (Pending)
     Dim itemsScreen = OpenScreen(Of StocktakeItem.Details.Fields)(GetType(StocktakeItem.Details.Configuration), New StocktakeItem.Details.SpawnParameters With {.StocktakeID = stocktake, .StocktakeStockLocationID = line})
     Dim view = Ui.OnUI(_form, Function() Ui.Descendants(itemsScreen.StocktakeItemGrid).OfType(Of DataGridView)().First())
-    For Each item In {units(1), stray}
+    For Each item In {units(1), stray, lost(0), pallet}
       _form.BeginInvoke(New Action(Sub()
                                      view.CurrentCell = view.Rows.Cast(Of DataGridViewRow)().Single(Function(r) item.Equals(r.Cells(Silos.StocktakeItem_FullList.Fields.STOCKLOCATIONNAME).Value)).Cells("STOCKTAKEITEMGRID_DELETEBUTTON")
                                      GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New DataGridViewCellEventArgs(view.CurrentCell.ColumnIndex, view.CurrentCell.RowIndex)})
                                    End Sub))
     Next
     Assert.Null(Press(itemsScreen.StocktakeItemSaveButton))
-    _dal.ExpireAllCache()
+    Assert.Equal({Nothing, Nothing, Nothing, "Pending"}, statusOf(lost.Append(pallet).ToArray()))
     Dim counts = _dal.StocktakeStockLocation_StocktakeItemCount.Get(line).Data.Rows(0)
     Assert.Equal({1, 1, 0, 1, 1, 1, 1}, {Silos.StocktakeStockLocation_StocktakeItemCount.Fields.EXPECTEDHANDLINGUNITCOUNT, Silos.StocktakeStockLocation_StocktakeItemCount.Fields.EXPECTEDSTOCKCAGECOUNT,
                              Silos.StocktakeStockLocation_StocktakeItemCount.Fields.UNEXPECTEDSTOCKCAGECOUNT, Silos.StocktakeStockLocation_StocktakeItemCount.Fields.PENDINGSTOCKCAGECOUNT,
@@ -186,13 +196,11 @@ Public Class StocktakeTests
                              Silos.StocktakeStockLocation_StocktakeItemCount.Fields.PENDINGINUNEXPECTEDHUCOUNT}.Select(Function(f) counts.Field(Of Integer)(f)))
     Dim complete = OpenDialog(Of StocktakeStockLocation_StockLocationComplete.Editor.Fields)(Sub() App.MainForm.OpenDialog(GetType(StocktakeStockLocation_StockLocationComplete.Editor.Configuration), New StocktakeStockLocation_StockLocationComplete.Editor.SpawnParameters With {.StocktakeStockLocationID = line}))
     Assert.Null(Press(complete.MainSaveButton, "Yes"))
-    Assert.Contains("* 2 Pending Items(s) will be marked as Missing", _asked)
+    Assert.Contains("* 3 Pending Items(s) will be marked as Missing", _asked)
     Ui.WaitUntil(Function() App.MainForm.CurrentDialog Is Nothing, "the dialog to close")
-    _dal.ExpireAllCache()
-    Dim items = _dal.StocktakeItem_FullList.Get(False, False, line, Nothing, Nothing, stocktake, False, False).Data.AsEnumerable()
-    Assert.Equal({"Missing", "Missing", "Missing In Missing HU", "Missing From Unexpected HU"}, {units(1)}.Concat(cages).Select(Function(c) items.Single(Function(r) r.Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKLOCATIONNAME) = c).Field(Of String)(Silos.StocktakeItem_FullList.Fields.STOCKTAKEITEMSTATUSNAME)))
+    Assert.Equal({"Missing", "Missing", "Missing In Missing HU", "Missing From Unexpected HU"}, statusOf({units(1)}.Concat(cages).ToArray()))
     Dim details = _dal.StockTake.Get(stocktake).Data.Rows(0)
-    Assert.Equal("1 of 5", details.Field(Of String)(Silos.StockTake.Fields.MISSINGINMISSINGHUTEXT))
+    Assert.Equal("1 of 6", details.Field(Of String)(Silos.StockTake.Fields.MISSINGINMISSINGHUTEXT))
   End Sub
 
   ''' <summary>Stocktakes' filters: the ref typed, the stocktake dates and the status each narrow the list.</summary>
