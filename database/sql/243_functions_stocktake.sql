@@ -223,7 +223,7 @@ END $$;
 
 -- X on a scanned stock item of a place takes its scan back. A row the place put on (expected in the place, or in a unit
 -- the place put on) is pending again: Pending, or Pending In Pending HU while its unit is pending; a unit's cages its scan
--- made Pending are Pending In Pending HU again. A cage expected in an unexpected unit scanned there is Pending In
+-- made Pending are Pending In Pending HU again. A cage or pallet expected in an unexpected unit scanned there is Pending In
 -- Unexpected HU again. Any other row was added by the scan and goes, a unit's with the items it brought, scanned or not.
 CREATE FUNCTION dbo.usp_deletestocktakeitem(stocktakeitemid integer DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
