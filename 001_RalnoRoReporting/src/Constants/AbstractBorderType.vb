@@ -9,7 +9,7 @@ Namespace Constants
         HorizontalLines = 4
         VerticalLines = 8
         All = 16
-        OuterAndHorizontal = 5
+        OuterAndHorizontal = Outer Or HorizontalLines
     End Enum
 
 End Namespace
