@@ -126,9 +126,10 @@ Namespace Helpers
                 ' & is escaped first, so the &#60; entities added afterwards are not escaped
                 ' again.
                 value = value?.Replace("&", "&amp;")
+                value = value?.Replace("<", "&#60;")
                 value = value?.Replace(vbCrLf, "<br>")
             End If
-            htmlTextBox.Value = value?.Replace("<", "&#60;")
+            htmlTextBox.Value = value
             htmlTextBox.Size = New Telerik.Reporting.Drawing.SizeU(Telerik.Reporting.Drawing.Unit.Pixel(width.Value), Telerik.Reporting.Drawing.Unit.Pixel(height))
             htmlTextBox.Location = New Telerik.Reporting.Drawing.PointU(Telerik.Reporting.Drawing.Unit.Pixel(leftPosition), Telerik.Reporting.Drawing.Unit.Pixel(topPosition))
             leftPosition += CInt(htmlTextBox.Size.Width.Value)
@@ -329,7 +330,7 @@ Namespace Helpers
                         expr += "Fields." & [field]
                     End If
 
-                    If prefix <> "" AndAlso format IsNot Nothing Then expr += ")"
+                    If prefix <> "" AndAlso format IsNot Nothing AndAlso Not type Is GetType(Boolean) Then expr += ")"
 
                     Return expr
                 Case RalnoRo.Reporting.Constants.ExpressionType.AggregatedSum
@@ -478,13 +479,15 @@ Namespace Helpers
             ' measured height is used directly. The 6 px added here is also added on the final
             ' return.
             If width Is Nothing OrElse width >= textSize.Width Then
+                textFont.Dispose()
+                measureGraphics.Dispose()
                 Return totalHeight + 6
             End If
 
             'Fix for height of text if it has linebreaks
             'Only calculate when needed
             Dim maxWidth As Integer = width - 10
-            Dim totalLines As Integer = 0
+            Dim totalLines As Integer = 1
             Dim currentStringLength As Integer = 0              'Initialize the current string length
             Dim spaceWidth As Integer = measureGraphics.MeasureString(" ", textFont).Width
             Dim lineBreaks = text.Split(vbNewLine).ToList()
@@ -502,7 +505,7 @@ Namespace Helpers
 
                     ' A word that no longer fits within maxWidth (the width less 10 px) starts a
                     ' new line and adds one to totalLines. Example: maxWidth 100 and two words of
-                    ' 60 px each leave totalLines at 1.
+                    ' 60 px each leave totalLines at 2.
                     If currentStringLength + wordWidth <= maxWidth Then
                         currentStringLength += wordWidth
                     Else
@@ -525,6 +528,8 @@ Namespace Helpers
             'Fix based on total lines added
             totalHeight = oneLineSize.Height * totalLines
 
+            textFont.Dispose()
+            measureGraphics.Dispose()
             Return totalHeight + 6
         End Function
 
