@@ -196,7 +196,7 @@ Namespace Helpers
                     IO.File.WriteAllBytes(fileFullName, byteArray)
 
                     If openFile = True Then
-                        Dim oProc As New Process
+                        Using oProc As New Process
                         ' UseShellExecute defaults to False on .NET Core, where a document path
                         ' will not open in its associated program without it. The desktop's
                         ' opener takes the path (Mono's shell-execute runs only programs).
@@ -204,6 +204,7 @@ Namespace Helpers
                             .UseShellExecute = True
                         }
                         oProc.Start()
+                        End Using
                     End If
                 Catch ex1 As Exception
                     ErrorMessage = String.Format("{0} creating the Report file: {1}", "An error occurred while", ex1.Message)
