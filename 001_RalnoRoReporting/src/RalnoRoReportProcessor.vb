@@ -26,11 +26,12 @@ Public Class RalnoRoReportProcessor
     End Property
 
     Public Sub RenderReport(format As String, reportSource As ReportSource, deviceInfo As Hashtable)
+        _processorException = Nothing
         _renderingResult = _reportProcessor.RenderReport(format, reportSource, deviceInfo)
     End Sub
 
     Private Sub ReportProcessorError(sender As Object, e As ErrorEventArgs) Handles _reportProcessor.[Error]
-        ' RenderReport never resets this, so it keeps the latest error from any render.
+        ' RenderReport resets this first, so it keeps the error from the latest render.
         _processorException = e.Exception
     End Sub
 End Class
