@@ -109,12 +109,14 @@ Namespace Rendering
                 logoHeight = 0
             End If
             Dim heightToUse As Integer
-            ' Automatic height is title 30 plus subtitle 30, or 60 with side texts, raised to the
-            ' logo height if that is taller; a logo 120 high gives 120.
+            ' Automatic height is title 30 plus subtitle 30, or 60 with side texts plus 30 for a
+            ' subtitle text below them, raised to the logo height if that is taller; a logo 120
+            ' high gives 120.
             If _HeaderHeight Is Nothing Then
                 Dim totalheight As Integer = TITLE_HEIGHT
                 If _leftTextItem IsNot Nothing Or _rightTextItem IsNot Nothing Then
                     totalheight = totalheight + MULTILINE_SUBTITLE_HEIGHT
+                    If _subTitleTextItem.Text IsNot Nothing Then totalheight = totalheight + SUBTITLE_HEIGHT
                 Else
                     totalheight = totalheight + SUBTITLE_HEIGHT
                 End If
@@ -208,9 +210,9 @@ Namespace Rendering
                 Dim separatorTextBox As TextBox = _reportHelper.CreateLineSeperator(width + 1, SEPERATOR_HEIGHT, 0, heightToUse - SEPERATOR_HEIGHT - LOWER_PADDING)
                 returnSection.Items.AddRange({separatorTextBox})
             Else
-                ' With the line hidden, a blank white box 20 high is drawn at the logo height
-                ' instead.
-                Dim separatorTextBox As TextBox = _reportHelper.CreateTextBox("", width + 2, New PresentationItem() With {.BackColor = Color.White, .FontColor = Color.White}, Nothing, Nothing, 0, False, logoHeight, False, 20, False, False, False, False, False, False, False, False)
+                ' With the line hidden, a blank white box 20 high is drawn at the bottom of the
+                ' section instead.
+                Dim separatorTextBox As TextBox = _reportHelper.CreateTextBox("", width + 2, New PresentationItem() With {.BackColor = Color.White, .FontColor = Color.White}, Nothing, Nothing, 0, False, heightToUse - 20, False, 20, False, False, False, False, False, False, False, False)
                 returnSection.Items.Add(separatorTextBox)
             End If
             Return returnSection
