@@ -183,15 +183,18 @@ Namespace Sections
 					Dim isNewHeight As Boolean = flowTextItem.Height IsNot Nothing
 					If isNewHeight = False Then
 						If flowTextItem.ImageStream Is Nothing = False Then
-							Dim bmp = New Bitmap(flowTextItem.ImageStream)
-							' The image is scaled to the cell width with its aspect ratio kept.
-							' Example: a 400×200 image in a 100-wide cell gets height 50.
-							Dim aspect As Decimal = Convert.ToDecimal(bmp.Width) / Convert.ToDecimal(flowTextItem.Width)
-							flowTextItem.Height = Convert.ToInt32(Decimal.Divide(bmp.Height, aspect))
-							flowTextItem.OriginalHeight = flowTextItem.Height
+							Using bmp As New Bitmap(flowTextItem.ImageStream)
+								' The image is scaled to the cell width with its aspect ratio kept.
+								' Example: a 400×200 image in a 100-wide cell gets height 50.
+								Dim aspect As Decimal = Convert.ToDecimal(bmp.Width) / Convert.ToDecimal(flowTextItem.Width)
+								flowTextItem.Height = Convert.ToInt32(Decimal.Divide(bmp.Height, aspect))
+								flowTextItem.OriginalHeight = flowTextItem.Height
+							End Using
 						Else
 							flowTextItem.Height = _internalReportHelper.CalculateHeight(flowTextItem.Text, flowTextItem.Presentation.FontName, flowTextItem.Presentation.FontSize.Value, flowTextItem.Width, flowTextItem.Presentation.Bold, flowTextItem.Presentation.Italics, flowTextItem.Presentation.Underline)
 						End If
+					ElseIf flowTextItem.ImageStream IsNot Nothing Then
+						flowTextItem.OriginalHeight = flowTextItem.Height
 					End If
 					' Multi-row items are left out here. They are fitted across their rows in the
 					' next pass.
@@ -311,7 +314,7 @@ Namespace Sections
 			_flowTextRows = newRows
             currentTopPosition = 0
             For Each currentRow In _flowTextRows
-                Dim leftIndex As Integer = _leftPadding
+                Dim leftIndex As Integer = If(currentRow.TextItems.Count > 0 AndAlso currentRow.TextItems(0).LeftPadding > 0, currentRow.TextItems(0).LeftPadding, _leftPadding)
                 For Each otherRow In _flowTextRows
                     If (otherRow.TextItems.Count <> 0) AndAlso (currentRow.TextItems.Count <> 0) AndAlso (currentRow.TextItems(0).RowIndex > otherRow.TextItems(0).RowIndex) Then
                         For Each otherItem In otherRow.TextItems
@@ -326,7 +329,6 @@ Namespace Sections
                     End If
                 Next
                 For Each flowTextItem In currentRow.TextItems
-                    leftIndex += flowTextItem.LeftPadding
                     If flowTextItem.ImageStream IsNot Nothing Then
                         Dim imageHeight As Integer
                         ' A multi-row image keeps its scaled height. A blank box below it fills
