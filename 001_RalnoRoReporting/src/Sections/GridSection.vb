@@ -422,6 +422,8 @@ Namespace Sections
                         }
                     }
 
+                .Header = New TextItem With {.Text = caption}
+
                 If width IsNot Nothing Then
                     .Width = width
                 End If
@@ -648,8 +650,8 @@ Namespace Sections
                         _internalReportHelper.GetDataExpression(gridColumn.Data, ExpressionType.BoundData, Nothing),
                         gridColumn.Width,
                         New PresentationItem With {
-                            .Bold = True,
-                            .FontSize = _fontSize,
+                            .Bold = gridColumn.Data.Presentation.Bold,
+                            .FontSize = gridColumn.Data.Presentation.FontSize,
                             .BackColor = gridColumn.Data.Presentation.BackColor,
                             .FontColor = gridColumn.Data.Presentation.FontColor,
                             .AlignmentH = gridColumn.Data.Presentation.AlignmentH
@@ -905,7 +907,7 @@ Namespace Sections
                     End If
 
                     ' Traffic-light rules are added before the column's own conditional rules.
-                    If _hasTrafficLightID Then
+                    If _hasTrafficLightID AndAlso col.Data IsNot Nothing Then
                         For Each trafficLight In REPORTSV.TrafficLightList.Invoke
                             Dim newPres = col.Data.Presentation.Clone()
                             newPres.FontColor = trafficLight.ForeColour
@@ -1109,14 +1111,13 @@ Namespace Sections
 
             End If
 
-            ' Totals appear only when at least one group exists and the border style is Outer, All
-            ' or OuterAndHorizontal; with any other style the footer built above is dropped, so no
-            ' totals or caption are shown.
-            If _report.Groups.Count > 0 AndAlso {
+            ' Totals appear whenever at least one group exists. A footer without totals is only
+            ' attached when the border style is Outer, All or OuterAndHorizontal.
+            If _report.Groups.Count > 0 AndAlso (_hasFooter OrElse {
                     AbstractBorderType.Outer,
                     AbstractBorderType.All,
                     AbstractBorderType.OuterAndHorizontal
-                }.Contains(_borders) Then
+                }.Contains(_borders)) Then
 
                 _report.Groups.Last.GroupFooter = footerSection
 
