@@ -249,7 +249,10 @@ Public Class LinearChartSection
                 .DataPointLabel = annotationDef.Label
                 .DataPointLabelAlignment = LineDataPointLabelAlignment.Right
                 ' Tahoma at 7 points minus 1 gives 6-point label text.
-                Dim newSize = New System.Drawing.Font(New System.Drawing.FontFamily("Tahoma"), 7, FontStyle.Regular).SizeInPoints - 1
+                Dim newSize As Single
+                Using tahomaFamily As New System.Drawing.FontFamily("Tahoma"), tahomaFont As New System.Drawing.Font(tahomaFamily, 7, FontStyle.Regular)
+                    newSize = tahomaFont.SizeInPoints - 1
+                End Using
                 .DataPointLabelStyle.Font.Size = Unit.Point(newSize)
                 'datapoint labels do not work for date-time related x axis...hide all labels with the exception of the first
                 Dim labelsToDisplayFormattingRule = New FormattingRule
@@ -389,7 +392,7 @@ Public Class LinearChartSection
             axis.Scale = New NumericalScale
             CType(axis.Scale, NumericalScale).MajorStep = ad.MajorStep
             CType(axis.Scale, NumericalScale).MinorStep = ad.MinorStep
-            CType(axis.Scale, NumericalScale).LabelStep = ad.MajorStep
+            CType(axis.Scale, NumericalScale).LabelStep = ad.LabelStep
             CType(axis.Scale, Telerik.Reporting.NumericalScale).Minimum = 0
             CType(axis.Scale, Telerik.Reporting.NumericalScale).Maximum = 0
 
