@@ -164,6 +164,7 @@ Namespace Sections
             'render the header
             If _headerText IsNot Nothing Then
                 ' The header spans the full report width, not only the combined column width.
+                ' RenderHeader moves _topPosition below the header, so the columns start under it.
                 RenderHeader(_valuePanel, _report.Width)
             End If
 
@@ -182,7 +183,7 @@ Namespace Sections
                     If _listDataItem.Height Is Nothing Then
                         ' A row without its own height uses the section row height times its span,
                         ' so a row height of 20 with RowSpan 3 takes 60. The panel is as tall as
-                        ' the tallest column.
+                        ' the tallest column plus any header.
                         _columnHeight += _rowHeight * _listDataItem.RowSpan
                     Else
                         _columnHeight += _listDataItem.Height * _listDataItem.RowSpan
@@ -200,7 +201,7 @@ Namespace Sections
                 _horizontalPosition += _listSectionColumn._rightPadding
             Next
 
-            _valuePanel.Height = Unit.Pixel(_maxColumnHeight)
+            _valuePanel.Height = Unit.Pixel(_maxColumnHeight + _topPosition)
 
             _valuePanel.Width = Unit.Pixel(_combinedColumnWidth)
 
@@ -222,7 +223,7 @@ Namespace Sections
 
             _detailSection.Items.Add(_valuePanel)
 
-            _detailSection.Height = Unit.Pixel(_maxColumnHeight)
+            _detailSection.Height = Unit.Pixel(_maxColumnHeight + _topPosition)
 
             _report.AddSection(_detailSection)
 
