@@ -131,16 +131,20 @@ Namespace Sections
                 logopb.Style.BorderStyle.Left = Telerik.Reporting.Drawing.BorderType.Solid
                 logopb.Style.BorderStyle.Right = Telerik.Reporting.Drawing.BorderType.Solid
 
-                logopb.Style.BorderColor.Top = _borderColor.Value
-                logopb.Style.BorderColor.Bottom = _borderColor.Value
-                logopb.Style.BorderColor.Left = _borderColor.Value
-                logopb.Style.BorderColor.Right = _borderColor.Value
+                If _borderColor.HasValue Then
+                    logopb.Style.BorderColor.Top = _borderColor.Value
+                    logopb.Style.BorderColor.Bottom = _borderColor.Value
+                    logopb.Style.BorderColor.Left = _borderColor.Value
+                    logopb.Style.BorderColor.Right = _borderColor.Value
+                End If
 
-                logopb.Style.BorderWidth.Top = New Unit(_borderWidth.Value)
-                logopb.Style.BorderWidth.Bottom = New Unit(_borderWidth.Value)
-                logopb.Style.BorderWidth.Left = New Unit(_borderWidth.Value)
+                If _borderWidth.HasValue Then
+                    logopb.Style.BorderWidth.Top = New Unit(_borderWidth.Value)
+                    logopb.Style.BorderWidth.Bottom = New Unit(_borderWidth.Value)
+                    logopb.Style.BorderWidth.Left = New Unit(_borderWidth.Value)
 
-                logopb.Style.BorderWidth.Right = New Unit(_borderWidth.Value)
+                    logopb.Style.BorderWidth.Right = New Unit(_borderWidth.Value)
+                End If
             End If
 
             logosd.Items.AddRange(New ReportItemBase() {logopb})
