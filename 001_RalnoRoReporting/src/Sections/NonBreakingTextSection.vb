@@ -99,15 +99,15 @@ Namespace Sections
 
             Next
 
+            If Not _fontSize.HasValue Then
+                _fontSize = 8
+            End If
+
             textItem.Presentation = New PresentationItem() With _
                     {
                         .FontSize = _fontSize,
                         .AlignmentH = _alignment
                     }
-
-            If Not _fontSize.HasValue Then
-                _fontSize = 8
-            End If
 
             If _fontType.HasValue Then
                 textItem.Presentation.FontName = _fontType.ToString()
