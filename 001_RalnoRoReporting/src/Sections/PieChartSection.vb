@@ -127,9 +127,11 @@ Namespace Sections
 
 
                     Dim colorPalette As New Telerik.Reporting.Drawing.ColorPalette
-                    ' Adds one palette colour per row, in row order. Rows sharing a name merge
-                    ' into one slice but still each add a colour.
+                    ' Adds one palette colour per distinct name, in order of first appearance.
+                    ' Rows sharing a name merge into one slice and take the first row's colour.
+                    Dim seenNames As New HashSet(Of Object)
                     For Each sectorRow As DataRow In _dataTable.Rows
+                        If Not seenNames.Add(sectorRow(_nameColumn)) Then Continue For
                         ' The column must hold integers. A DBNull cell reaches the colour lookup
                         ' as Nothing.
                         Dim trafficLight = sectorRow.Field(Of Integer?)(_trafficLightColumn)
