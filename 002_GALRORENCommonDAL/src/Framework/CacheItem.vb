@@ -47,7 +47,7 @@ Public Class CacheItem
     End Get
     Set(value As Integer?)
       If value.HasValue Then
-        ExpiryDateTime = DateTime.Now.AddSeconds(value.Value)
+        ExpiryDateTime = DateTime.Now.AddMinutes(value.Value)
       End If
       _cacheExpiryMins = value
     End Set
