@@ -56,6 +56,7 @@ Public Class Connection
            String.IsNullOrEmpty(AppDbCredentials.Database) = False AndAlso
            String.IsNullOrEmpty(AppDbCredentials.UserName) = False AndAlso
            String.IsNullOrEmpty(AppDbCredentials.Password) = False Then
+          If _connection IsNot Nothing Then _connection.Dispose()
           _connection = New SqlConnection(ConnectionString)
           ConnectionError = ""
           _connection.Open()
