@@ -69,11 +69,8 @@ Public Class ProcResult
         If sqlException Is Nothing AndAlso dotNetException Is Nothing AndAlso typeScriptError Is Nothing Then
 			Success = True
         Else
-            ' Only PROCESS calls are marked failed here. For other types, Success keeps whatever
-            ' value it already had.
-            If ProcType = Constants.ProcType.PROCESS Then
-				InformationIssue(callingAppName, queueTicks, typeScriptError, dotNetException, sqlException)
-			End If
+            ' Every failed call is marked failed here, whatever its type.
+            InformationIssue(callingAppName, queueTicks, typeScriptError, dotNetException, sqlException)
 
 		End If
 
@@ -101,7 +98,7 @@ Public Class ProcResult
 			Else
 
 				Dim indexStart As Integer = errmsg.IndexOf(">>>")
-				Message = errmsg.Substring(indexStart)
+				Message = If(indexStart >= 0, errmsg.Substring(indexStart), errmsg)
 
 			End If
 
