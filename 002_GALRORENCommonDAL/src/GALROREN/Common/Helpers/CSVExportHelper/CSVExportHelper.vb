@@ -206,9 +206,9 @@ Public Class CSVExportHelper
         Try
             ' False overwrites any existing file. Encoding.UTF8 writes a byte order mark, which
             ' helps spreadsheets read the £ sign.
-            Dim file As New StreamWriter(FileFullName, False, Encoding.UTF8)
-            file.Write(GeneralHelpers.TrimIfLast(_csvBuilder.ToString, vbCrLf))
-            file.Close()
+            Using file As New StreamWriter(FileFullName, False, Encoding.UTF8)
+                file.Write(GeneralHelpers.TrimIfLast(_csvBuilder.ToString, vbCrLf))
+            End Using
         Catch ex As Exception
             result = False
             _errorMessage = ex.Message
