@@ -68,6 +68,7 @@ Public Module EncryptionHelper
         Dim xmlDocument = New XmlDocument()
         xmlDocument.Load(_fileFullName)
         Dim dbCredentialNode = xmlDocument.SelectSingleNode($"//credential[@id='{appNameSpace.ToUpper}_{serverName.ToUpper}_dbusername']")
+        If dbCredentialNode Is Nothing Then Return New AppDBCredentials()
 
         Dim CredentialsClass = New AppDBCredentials()
         CredentialsClass.UserName = Decrypt(dbCredentialNode?.Attributes(ATTRIBUTE_USERNAME)?.Value)
