@@ -167,7 +167,7 @@ Public Class ExcelImportHelper
                             ElseIf Not String.IsNullOrEmpty(cellVal) Then
                                 Select Case column.Type
                                     Case GetType(Decimal)
-                                        If GeneralHelpers.IsNumeric(cellVal, System.Globalization.NumberStyles.AllowDecimalPoint) Then
+                                        If GeneralHelpers.IsNumeric(cellVal, System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowLeadingSign) Then
                                             rowImport(column.FieldName) = CType(cellVal, Decimal)
                                         ElseIf Not String.IsNullOrEmpty(cellVal) Then
                                             If cell <> "" Then
