@@ -60,7 +60,7 @@ Public Class FileInfoHelper
         Try
             ' FileMode.Open throws if the file disappears after the check above; the catches below
             ' turn that into a result.
-            Using FS As New IO.FileStream(filePath, IO.FileMode.Open)
+            Using FS As New IO.FileStream(filePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                 Using FileReader = New IO.StreamReader(FS)
                     Dim FileBytes As Byte() = myASCIIEncoding.GetBytes(FileReader.ReadToEnd)
                     'calculate hash code for file
