@@ -201,6 +201,7 @@ Namespace Global.GALROREN.Common.Helpers.FileManagementHelper
                 ' error.
                 If overwrite And _ftp.FtpFileExists(targetFileName) Then
                     If Not _ftp.FtpDelete(targetFileName) Then
+                        ErrorInfo = _ftp.LastErrorMessage
                         Return FileManagementConstants.FILE_MANAGEMENT_RESULT.OPERATION_FAILED
                     End If
                 End If
@@ -302,7 +303,7 @@ Namespace Global.GALROREN.Common.Helpers.FileManagementHelper
         Function FTPFileList(remoteServerId As Integer, location As String) As List(Of String)
             Try
                 If FTPLogin(remoteServerId) <> FileManagementConstants.FILE_MANAGEMENT_RESULT.OK Then
-                    ErrorInfo = _ftp.LastErrorMessage
+                    ErrorInfo = "Failed to connect to FTP"
                     Return Nothing
                 End If
                 Return _ftp.ListDirectory(ConformFTPFilePath(location, True))
@@ -326,7 +327,7 @@ Namespace Global.GALROREN.Common.Helpers.FileManagementHelper
         Function FTPItemList(remoteServerId As Integer, location As String, Optional isFileOnly As Boolean = False, Optional isDirectoryOnly As Boolean = False) As List(Of String)
             Try
                 If FTPLogin(remoteServerId) <> FileManagementConstants.FILE_MANAGEMENT_RESULT.OK Then
-                    ErrorInfo = _ftp.LastErrorMessage
+                    ErrorInfo = "Failed to connect to FTP"
                     Return Nothing
                 End If
                 Dim items As New List(Of String)
@@ -358,7 +359,7 @@ Namespace Global.GALROREN.Common.Helpers.FileManagementHelper
         Function FTPFileListRecurse(remoteServerId As Integer, location As String) As List(Of String)
             Try
                 If FTPLogin(remoteServerId) <> FileManagementConstants.FILE_MANAGEMENT_RESULT.OK Then
-                    ErrorInfo = _ftp.LastErrorMessage
+                    ErrorInfo = "Failed to connect to FTP"
                     Return Nothing
                 End If
                 ' location is passed unchanged, so RootFolder is not applied and the caller must
@@ -379,7 +380,7 @@ Namespace Global.GALROREN.Common.Helpers.FileManagementHelper
         Function FTPDownloadToStream(remoteServerId As Integer, target As String) As MemoryStream
             Try
                 If FTPLogin(remoteServerId) <> FileManagementConstants.FILE_MANAGEMENT_RESULT.OK Then
-                    ErrorInfo = _ftp.LastErrorMessage
+                    ErrorInfo = "Failed to connect to FTP"
                     Return Nothing
                 End If
 
@@ -402,7 +403,7 @@ Namespace Global.GALROREN.Common.Helpers.FileManagementHelper
             ' in ErrorInfo.
             Try
                 If FTPLogin(remoteServerId) <> FileManagementConstants.FILE_MANAGEMENT_RESULT.OK Then
-                    ErrorInfo = _ftp.LastErrorMessage
+                    ErrorInfo = "Failed to connect to FTP"
                     Return False
                 End If
 
