@@ -55,7 +55,7 @@ Namespace Global.GALROREN.Common.Helpers
                 ' https://www.codeproject.com/Tips/1178855/Using-ImageMagick-in-NET
                 Using images As New MagickImageCollection
                     ' When both a path and a stream are given, the path is used.
-                    If sourceFilePath IsNot Nothing Then
+                    If Not String.IsNullOrEmpty(sourceFilePath) Then
                         ' Density 72 sets the resolution at which documents are rasterised.
                         ' FrameIndex 0 with FrameCount 1 reads only the first page or frame.
                         images.Read(sourceFilePath, New MagickReadSettings With {
