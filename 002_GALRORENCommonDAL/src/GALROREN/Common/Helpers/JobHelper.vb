@@ -106,12 +106,14 @@ Public Class JobHelper
                 AddInfo.Invoke($"Creating compressed file ... @{APSV.LocalDateTime}", False)
 
                 ' Compression and deletion failures are only reported through AddInfo, and the
-                ' method still returns success. Deletion runs whatever the compression result.
+                ' method still returns success. Deletion runs only when compression succeeds.
                 Dim compressReply As JobHelperResult = JobHelper.CompressFile(New FileInfo(backupFile))
-                If compressReply.IsCriticalError Then AddInfo.Invoke(compressReply.CriticalErrorMessage, False)
-
-                Dim deleteReply As JobHelperResult = JobHelper.DeleteFile(backupFile)
-                If deleteReply.IsCriticalError Then AddInfo.Invoke(deleteReply.CriticalErrorMessage, False)
+                If compressReply.IsCriticalError Then
+                    AddInfo.Invoke(compressReply.CriticalErrorMessage, False)
+                Else
+                    Dim deleteReply As JobHelperResult = JobHelper.DeleteFile(backupFile)
+                    If deleteReply.IsCriticalError Then AddInfo.Invoke(deleteReply.CriticalErrorMessage, False)
+                End If
 
             End If
 
@@ -325,7 +327,7 @@ Public Class JobHelper
 
     ''' <summary>
     ''' Writes the path with spaces turned to underscores, plus .gz, and leaves the source in place.
-    ''' The replacement covers the whole path, folders included. Hidden files and names ending in
+    ''' The replacement covers the file name only, not the folders. Hidden files and names ending in
     ''' lower-case .gz are skipped without error, but the file is still opened for reading first. An
     ''' existing .gz of that name is overwritten.
     ''' </summary>
@@ -334,7 +336,7 @@ Public Class JobHelper
         Try
 
             Dim curFile As String = fi.FullName
-            Dim newFile As String = curFile.Replace(" ", "_")
+            Dim newFile As String = Path.Combine(Path.GetDirectoryName(curFile), Path.GetFileName(curFile).Replace(" ", "_"))
 
             Using originalFileStream As FileStream = fi.OpenRead()
 
