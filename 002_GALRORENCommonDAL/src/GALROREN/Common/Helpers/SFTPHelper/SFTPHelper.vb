@@ -238,7 +238,7 @@ Namespace Global.GALROREN.Common.Helpers.SFTPHelper
                         ' "C:\out\sub\a.txt" give "/in/sub/a.txt".
                         uploadPathAndFile = file.Replace(sourceFolderPathAndName, uploadFolderPathAndName).Replace("\", "/")
                     Else
-                        uploadPathAndFile = IO.Path.GetDirectoryName(sourceFolderPathAndName) & "/" & file.Replace(sourceFolderPathAndName, "").Replace("\", "/")
+                        uploadPathAndFile = IO.Path.GetFileName(sourceFolderPathAndName.TrimEnd("\"c, "/"c)) & "/" & file.Replace(sourceFolderPathAndName, "").Replace("\", "/").TrimStart("/"c)
                     End If
                     ' The first failed file stops the loop. Files already uploaded stay on the
                     ' server.
@@ -328,6 +328,7 @@ Namespace Global.GALROREN.Common.Helpers.SFTPHelper
 
                     ' The client sends a keep-alive every minute so an idle connection between
                     ' calls is less likely to be closed by the server.
+                    If _client IsNot Nothing Then _client.Dispose()
                     _client = New SftpClient(_serverName, _port, _userName, _loginPassword) With {.KeepAliveInterval = New TimeSpan(0, 1, 0)}
                     _client.Connect()
 
@@ -337,7 +338,10 @@ Namespace Global.GALROREN.Common.Helpers.SFTPHelper
                 End Try
 
                 Dim result As Models.SFTPHelperResult = SetWorkingDirectory()
-                If result.IsCriticalError Then Return result
+                If result.IsCriticalError Then
+                    Disconnect()
+                    Return result
+                End If
 
             End If
 
