@@ -377,6 +377,7 @@ Public Class SecurityHelper
                 If Not result.Success Then AddError(result.ExtendedErrorMessage)
                 result = dropLoginDB.ExecuteSqlCommand($"DROP LOGIN {QuoteSqlName(loginName)}")
                 If Not result.Success Then AddError(result.ExtendedErrorMessage)
+                dropLoginDB.CloseConn()
 
                 'SendEmail that user has been made inactive
                 Dim continueResult As GALROREN.Common.Structures.JobHelperResult = SendEmail_UnauthorisedUserAlert(displayName, emailAddress, userName, AddInfo)
@@ -582,7 +583,7 @@ Public Class SecurityHelper
         Dim appNamespace As String = appDbService.APPNAMESPACE.ToLower
         Dim masterDB As New AppDBService()
         masterDB.OpenConn(appDbService.DBConnection.AppDbCredentials.Server, "master", appDbService.DBConnection.AppDbCredentials.UserName, appDbService.DBConnection.AppDbCredentials.Password)
-        Dim loginCacheItem As CacheItem = masterDB.ExecuteSqlSelect($"SELECT Name As LoginName FROM sys.sql_logins WHERE type_desc = 'SQL_LOGIN'" & $" AND name COLLATE DATABASE_DEFAULT LIKE ('{appNamespace}_%')")
+        Dim loginCacheItem As CacheItem = masterDB.ExecuteSqlSelect($"SELECT Name As LoginName FROM sys.sql_logins WHERE type_desc = 'SQL_LOGIN'" & $" AND name COLLATE DATABASE_DEFAULT LIKE ('{QuoteSqlText(appNamespace).Replace("\", "\\").Replace("[", "\[").Replace("_", "\_").Replace("%", "\%")}\_%') ESCAPE '\'")
         If Not loginCacheItem.Success Then
             masterDB.CloseConn()
             Return New GALROREN.Common.Structures.JobHelperResult(loginCacheItem.ExtendedErrorMessage)
@@ -999,7 +1000,7 @@ Public Class SecurityHelper
         Dim errorMessageTitle As String = "Two Factor Authentication failed"
         If twoFactorTypeID = 2 Then
             Dim twoFactorSecretKey As String = GetTwoFactorSecretKey(dbUserID)
-            If twoFactorSecretKey Is Nothing Then Return Nothing
+            If twoFactorSecretKey Is Nothing Then Return New GALROREN.Common.Structures.JobHelperResult($"{errorMessageTitle}: Two Factor Secret Key is not configured")
             If Not New TwoFactorAuthenticator().ValidateTwoFactorPIN(twoFactorSecretKey, twoFactorAccessCode.Replace(" ", ""), False) Then Return New GALROREN.Common.Structures.JobHelperResult($"The Authenticator Access Code is incorrect")
 
         ElseIf twoFactorTypeID = 1 Then
