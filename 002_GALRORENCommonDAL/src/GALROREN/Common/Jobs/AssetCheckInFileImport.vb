@@ -141,7 +141,7 @@ Namespace Global.GALROREN.Common.Jobs
       _sftpHelper.Disconnect()
     End Sub
 
-    Private Function CopySFTPFileToBlob(uniqueIdentifier As String, fileName As String, assetCheckInID As Integer, consignmentClientID As Integer) As JobHelperResult
+    Private Function CopySFTPFileToBlob(uniqueIdentifier As String, fileName As String, assetCheckInID As Integer, consignmentClientID As Integer?) As JobHelperResult
       Dim sftpFile As String = uniqueIdentifier & "/" & fileName
       Dim tempFolder As String = IO.Path.GetFullPath(IO.Path.GetTempPath)
       ' The trailing separator makes the prefix test below match only real children. Without it, a
