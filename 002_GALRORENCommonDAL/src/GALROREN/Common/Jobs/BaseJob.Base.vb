@@ -379,6 +379,7 @@ Public MustInherit Class BaseJob
             Dim jsonString As String = Me.ParameterText.Substring(position, Me.ParameterText.Length - position)
             strValue = Helpers.GeneralHelpers.TrimBeforeFirst(jsonString, "@").Trim()
         Else
+            If (Not Me.ParameterText.TrimStart().StartsWith("{")) Then Return Nothing
             Dim jsonStringObj = Newtonsoft.Json.Linq.JObject.Parse(Me.ParameterText)
             strValue = jsonStringObj.GetValue(fieldName, StringComparison.OrdinalIgnoreCase)?.Value(Of String)
         End If
@@ -397,7 +398,7 @@ Public MustInherit Class BaseJob
         ElseIf (GetType(T) Is GetType(Nullable(Of System.DateTime))) Then
             ' Only Nullable(Of DateTime) takes this path, in the exact invariant format. Any other
             ' text throws instead of returning Nothing.
-            retValue = CType(CObj(DateTime.ParseExact(strValue.ToString(), "MM/dd/yyyy hh:mm:ss", System.Globalization.DateTimeFormatInfo.InvariantInfo)), T)
+            retValue = CType(CObj(DateTime.ParseExact(strValue.ToString(), "MM/dd/yyyy HH:mm:ss", System.Globalization.DateTimeFormatInfo.InvariantInfo)), T)
         Else
             ' Other types go through their TypeConverter. Unparseable text returns Nothing rather
             ' than failing.
