@@ -113,6 +113,7 @@ Namespace Global.GALROREN.Common.Jobs
                         ' sent.
                         If jobHelperResult.IsCriticalError Then
                             AddError(jobHelperResult.CriticalErrorMessage)
+                            isElevate = False
                         End If
 
                         'Since we've just elevated the level, download the config row again
