@@ -52,10 +52,13 @@ Namespace Global.GALROREN.Common.Reports.DestructionCertificate.Custom
             ' The signature is decoded only for signed certificates. When the certificate is
             ' unsigned, _signatureImage stays Nothing, and every use is guarded by _isUnsigned.
             If Not Me._isUnsigned Then
-                Dim signatureImageStream As IO.MemoryStream = New IO.MemoryStream(Me._destructionCertificateCacheItem.Data.Rows(0).Field(Of Byte())(DAL.Silos.DestructionCertificate.Fields.SIGNATUREIMAGE))
-                ' Image.FromStream needs its stream for the life of the image. Copying into a new
-                ' Bitmap gives an image that does not rely on the stream.
-                Me._signatureImage = New System.Drawing.Bitmap(Drawing.Image.FromStream(signatureImageStream))
+                Using signatureImageStream As IO.MemoryStream = New IO.MemoryStream(Me._destructionCertificateCacheItem.Data.Rows(0).Field(Of Byte())(DAL.Silos.DestructionCertificate.Fields.SIGNATUREIMAGE))
+                    ' Image.FromStream needs its stream for the life of the image. Copying into a new
+                    ' Bitmap gives an image that does not rely on the stream.
+                    Using decodedImage As Drawing.Image = Drawing.Image.FromStream(signatureImageStream)
+                        Me._signatureImage = New System.Drawing.Bitmap(decodedImage)
+                    End Using
+                End Using
             End If
         End Sub
 
