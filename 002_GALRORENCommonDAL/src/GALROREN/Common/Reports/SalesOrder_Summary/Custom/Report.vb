@@ -537,7 +537,7 @@ Public Class Report
         ' received assets
         gridSection = New GridSection(_report.PageType, _salesOrderLine_ReceivedAssetCacheItem.Data)
 
-        Dim TotalRepatriationAssetCount As Integer? = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_ReceivedAssetCacheItem.Data, SalesOrderLine_ReceivedAsset_ReportList.Fields.TOTALASSETCOUNT)
+        Dim TotalRepatriationAssetCount As Integer? = Helpers.GeneralHelpers.Sum(Of Integer?)(_salesOrderLine_ReceivedAssetCacheItem.Data, SalesOrderLine_ReceivedAsset_ReportList.Fields.TOTALREPATRIATIONASSETCOUNT)
         gridSection.AddColumn(SalesOrderLine_ReceivedAsset_ReportList.Fields.ASSETTYPENAME, caption:="Assets Received", headerBackColour:=_headerBackColor, headerFontColour:=_headerFontColor, showTotal:=True)
         gridSection.AddColumn(SalesOrderLine_ReceivedAsset_ReportList.Fields.TOTALREPATRIATIONASSETCOUNT, ColumnType.MaskedColumn, caption:=If(_isTotalCaptionShowing, String.Format("{0:#,###,###}", TotalRepatriationAssetCount), Nothing), Width:=90, Format:="{0:n0}", headerFontColour:=_headerFontColor, headerBackColour:=_headerBackColor)
 
