@@ -112,7 +112,7 @@ Namespace Global.GALROREN.Common.Structures
             _UserMessage = procResult.UserErrorMessage(Nothing, Nothing)
             ' Validation failures are returned without being logged.
             If procResult.IsNotValidation Then
-                Helpers.GeneralHelpers.LogError($"{Helpers.GeneralHelpers.GetScreenNameFromFilePath(filePath)} - {methodName}", DAL.Constants.Enums.ErrorType.ScreenReportSubReportError, _UserMessage, Message, Nothing, Nothing, Nothing, Nothing, Nothing, procResult.ParameterText, Nothing, Nothing, Nothing, Nothing)
+                Helpers.GeneralHelpers.LogError($"{Helpers.GeneralHelpers.GetScreenNameFromFilePath(filePath)} - {methodName}", DAL.Constants.Enums.ErrorType.ScreenProcResultError, _UserMessage, Message, Nothing, Nothing, Nothing, Nothing, Nothing, procResult.ParameterText, Nothing, Nothing, Nothing, Nothing)
             End If
         End Sub
 
