@@ -105,7 +105,7 @@ Public Class JobHelperResult
             UserErrorMessage = CriticalErrorMessage
         End If
         ExtendedErrorMessage = UserErrorMessage
-        Me.Information = information
+        Me.Information = If(information, jobHelperResult.Information)
     End Sub
 
     ''' <summary>
