@@ -68,6 +68,10 @@ Namespace Silos
                     Dim start As Long = DateTime.Now.Ticks
 
                     Try
+                        ' A fresh buffer is made on each run before the handler is attached, so
+                        ' the result holds only this execution's server messages.
+                        _infoMessage = New System.Text.StringBuilder
+
                         ' A failed open is raised here and caught below, so it ends up in the
                         ' result instead of reaching the caller.
                         If (Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password)) Then
@@ -81,9 +85,6 @@ Namespace Silos
                         dbCommand.CommandText = thisProcResult.ProcName
                         dbCommand.Parameters.AddRange(colParms.ToArray)
 
-                        ' A fresh buffer is made on each run before the handler is attached, so
-                        ' the result holds only this execution's server messages.
-                        _infoMessage = New System.Text.StringBuilder
                         AddHandler dbCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                         dbCommand.ExecuteNonQuery()
