@@ -1,4 +1,5 @@
 Imports System.Collections.Concurrent
+Imports System.Collections.Generic
 Imports System.ComponentModel
 Imports GALROREN.Common.DAL.Framework
 Imports GALROREN.Common.Helpers
@@ -44,8 +45,13 @@ Namespace Silos.Address_ByDispatchOrderID
 
         ' Expired entries are dropped first, so the search below never returns one at or past its
         ' expiry.
-        For Each cachedItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(cachedItem)
+        Dim liveItems As New List(Of CacheItem)
+        Dim takenItem As CacheItem = Nothing
+        While CacheItemList.TryTake(takenItem)
+          If takenItem.ExpiryDateTime > Date.Now Then liveItems.Add(takenItem)
+        End While
+        For Each liveItem In liveItems
+          CacheItemList.Add(liveItem)
         Next
 
         ' Latest expiry comes first, so the newest matching load wins. Both branches match on the
