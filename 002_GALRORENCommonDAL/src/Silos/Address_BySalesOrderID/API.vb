@@ -44,8 +44,11 @@ Namespace Silos.Address_BySalesOrderID
 
         ' Expired entries are dropped first, so the search below never returns one at or past its
         ' expiry.
-        For Each cachedItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(cachedItem)
+        Dim cachedCount As Integer = CacheItemList.Count
+        Dim takenItem As CacheItem = Nothing
+        For takenIndex As Integer = 1 To cachedCount
+          If Not CacheItemList.TryTake(takenItem) Then Exit For
+          If takenItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(takenItem)
         Next
 
         ' Latest expiry comes first, so the newest matching load wins. Both branches match on the
