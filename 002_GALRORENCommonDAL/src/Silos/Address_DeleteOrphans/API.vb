@@ -61,6 +61,8 @@ Namespace Silos.Address_DeleteOrphans
                 ' Taken before connecting, so the elapsed time includes the connect. One tick is
                 ' 100 ns, so 10,000,000 ticks is one second.
                 Dim startTicks As Long = Date.Now.Ticks
+                'stores information (like progress) messages returned by SQL server
+                _infoMessage = New Text.StringBuilder
 
                 'Initialise connection
                 Try
@@ -85,9 +87,6 @@ Namespace Silos.Address_DeleteOrphans
                         .CommandText = result.ProcName
                         .Parameters.AddRange(sqlParameters.ToArray)
                     End With
-
-                    'stores information (like progress) messages returned by SQL server
-                    _infoMessage = New Text.StringBuilder
 
                     'enables us to receive the calculated progress messages back from sql which otherwise are not available during normal operation
                     AddHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
