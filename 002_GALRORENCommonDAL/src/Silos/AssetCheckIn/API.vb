@@ -67,8 +67,9 @@ Namespace Silos.AssetCheckIn
 
 
                 'expire cache
-                For Each item In (From cacheItem In CacheItemList Where cacheItem.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'Try and take the data from the cache. 
