@@ -73,6 +73,8 @@ Namespace Silos.AssetCheckIn_Complete
                 Dim conn As New Framework.Connection
                 Dim cmd As New SqlClient.SqlCommand
                 Dim startTicks As Long = Date.Now.Ticks
+                ' Capture sql information messages
+                _infoMessage = New System.Text.StringBuilder
 
                 Try
 
@@ -98,9 +100,7 @@ Namespace Silos.AssetCheckIn_Complete
 
                         cmd.Parameters.AddRange(SQLParameters.ToArray)
 
-                        ' Capture sql information messages
-                        _infoMessage = New System.Text.StringBuilder
-                        ' _infoMessage is replaced just before the handler is attached, so it
+                        ' _infoMessage was replaced before the connection opened, so it
                         ' collects only messages raised during this command.
                         AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
