@@ -74,10 +74,11 @@ Namespace Silos.AssetCheckIn_List
             Try
 
                 ' Remove all caches that have expired;
-                For Each c In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
+                For i As Integer = 1 To CacheItemList.Count
                     ' Expired items are removed before the search below, so it never returns data
                     ' past its expiry.
-                    CacheItemList.TryTake(c)
+                    Dim c As CacheItem = Nothing
+                    If CacheItemList.TryTake(c) AndAlso c.ExpiryDateTime > Date.Now Then CacheItemList.Add(c)
                 Next
 
                 ' See if we currently have matching data,
