@@ -43,8 +43,13 @@ Namespace Silos.AssetEvent
             Try
 
                 'REMOVE ALL EXPIRED ITEMS AS PART OF THE READ ACTIVITY
-                For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-                    Me.CacheItemList.TryTake(item)
+                Dim keptItems As New List(Of CacheItem)
+                Dim takenItem As CacheItem = Nothing
+                While Me.CacheItemList.TryTake(takenItem)
+                    If takenItem.ExpiryDateTime > Date.Now Then keptItems.Add(takenItem)
+                End While
+                For Each item In keptItems
+                    Me.CacheItemList.Add(item)
                 Next
 
                 'FETCH LATEST ADDED CACHED ITEM
