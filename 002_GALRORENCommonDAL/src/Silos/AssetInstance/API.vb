@@ -45,9 +45,13 @@ Public Class API
         Try
 
             '' Purge expired items
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
+            Dim purgeTime As Date = Date.Now
+            For i As Integer = 1 To CacheItemList.Count
+                Dim taken As CacheItem = Nothing
                 ' Expired items are taken out before the lookup so a stale item is not returned.
-                CacheItemList.TryTake((item))
+                If CacheItemList.TryTake(taken) AndAlso taken.ExpiryDateTime > purgeTime Then
+                    CacheItemList.Add(taken)
+                End If
             Next
 
             '' Find the highest matching cache item
