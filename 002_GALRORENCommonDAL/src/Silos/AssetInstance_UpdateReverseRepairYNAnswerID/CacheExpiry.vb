@@ -39,6 +39,7 @@ Public Class CacheExpiry
     APSVData.AssetCheckIn_ByUniqueIdentifier.CacheItemList.Clear()
     APSVData.AssetCheckIn_List.CacheItemList.Clear()
     APSVData.AssetEvent.CacheItemList.Clear()
+    APSVData.AssetInstance.CacheItemList.Clear()
     ' Decision-in-progress lists are cleared here under the asset model and asset type silos, and
     ' again further down under the sales order line silos. Each silo keeps its own list, so
     ' clearing one does not empty the others.
