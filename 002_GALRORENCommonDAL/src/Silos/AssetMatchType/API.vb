@@ -42,8 +42,11 @@ Public Class API
         Try
 
             ' Remove any expired cacheItems that may be lying around
-            For Each item As CacheItem In (From item1 As CacheItem In CacheItemList Where item1.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            Dim takenItem As CacheItem = Nothing
+            For i As Integer = 1 To CacheItemList.Count
+                If CacheItemList.TryTake(takenItem) AndAlso takenItem.ExpiryDateTime > Date.Now Then
+                    CacheItemList.Add(takenItem)
+                End If
             Next
             ' Check for a non expired matching cacheItem with sufficient rows
             For Each item As CacheItem In (From item1 As CacheItem In CacheItemList Order By item1.ExpiryDateTime Descending)
