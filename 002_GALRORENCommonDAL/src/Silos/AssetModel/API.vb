@@ -94,8 +94,12 @@ Namespace Silos.AssetModel
             Try
 
                 '#################### Expire cache items now ######################
-                For Each X As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(X)
+                ' TryTake always takes the head item, so each item is taken once and only the
+                ' unexpired ones are added back.
+                Dim PendingCount As Integer = CacheItemList.Count
+                For i As Integer = 1 To PendingCount
+                    Dim X As CacheItem = Nothing
+                    If CacheItemList.TryTake(X) AndAlso X.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(X)
                 Next
 
                 ''#### Find the Cache item that matches the proc params so we can get the associated dataset to process
