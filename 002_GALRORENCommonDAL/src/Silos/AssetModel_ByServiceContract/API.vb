@@ -39,9 +39,14 @@ Public Class API
 
         Try
             ' Expired items are removed before the lookup, so a stale result is never returned.
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item)
-            Next
+            Dim expiryCutoff As DateTime = DateTime.Now
+            If CacheItemList.Any(Function(ci) ci.ExpiryDateTime <= expiryCutoff) Then
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim taken As AssetModel_ByServiceContract.CacheItem = Nothing
+                    If Not CacheItemList.TryTake(taken) Then Exit For
+                    If taken.ExpiryDateTime > expiryCutoff Then CacheItemList.Add(taken)
+                Next
+            End If
             ' Newest expiry first, so the latest entry for the same contract wins. Both branches
             ' match on contract ID alone, so capped results are reused too.
             For Each cacheItem As AssetModel_ByServiceContract.CacheItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)
