@@ -41,8 +41,10 @@ Namespace Silos.AssetModel_ForeignAssetDecisionInProgress
 
                 Try
                     ' Expired items are removed first, so an expired table is never reused.
-                    For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-                        CacheItemList.TryTake(expiredItem)
+                    For pass = 1 To CacheItemList.Count
+                        Dim takenItem As CacheItem = Nothing
+                        If Not CacheItemList.TryTake(takenItem) Then Exit For
+                        If takenItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(takenItem)
                     Next
                     'find the first item that is not expired
                     For Each cachedItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)
