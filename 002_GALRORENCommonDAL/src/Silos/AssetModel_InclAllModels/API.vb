@@ -40,8 +40,12 @@ Namespace Silos.AssetModel_InclAllModels
 
                 Try
                     ' Expired items are removed first, so an expired table is never reused.
-                    For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-                        CacheItemList.TryTake(expiredItem)
+                    Dim checkTime = DateTime.Now
+                    Dim pendingCount As Integer = CacheItemList.Count
+                    Dim takenItem As CacheItem = Nothing
+                    For i As Integer = 1 To pendingCount
+                        If Not CacheItemList.TryTake(takenItem) Then Exit For
+                        If takenItem.ExpiryDateTime > checkTime Then CacheItemList.Add(takenItem)
                     Next
                     'find the first item that is not expired
                     For Each cachedItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)
