@@ -69,8 +69,10 @@ Namespace Silos.AssetModel_InclUnknown
                 End If
 
                 'remove any out of date cache
-                For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                Dim pendingCount As Integer = CacheItemList.Count
+                Dim takenItem As CacheItem = Nothing
+                For i As Integer = 1 To pendingCount
+                    If CacheItemList.TryTake(takenItem) AndAlso takenItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(takenItem)
                 Next
 
                 'get best match from cache if any
