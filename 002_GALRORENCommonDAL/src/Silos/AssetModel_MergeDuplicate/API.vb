@@ -48,6 +48,7 @@ Namespace Silos.AssetModel_MergeDuplicate
                 Dim connection As New Connection
                 Dim cmd As New SqlClient.SqlCommand
                 Dim runDateTicks = Date.Now.Ticks
+                _infoMessage = New StringBuilder
                 Try
                     If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(connection.ConnectionError)
                     cmd.Connection = connection.Conn
@@ -57,7 +58,6 @@ Namespace Silos.AssetModel_MergeDuplicate
                     cmd.Parameters.AddRange(params.ToArray)
 
                     'set up handler to capture all proc messages
-                    _infoMessage = New StringBuilder
                     ' Attached before the procedure runs so every message it prints is collected.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
