@@ -44,8 +44,12 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
         Try
             'remove expired items from cache
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim taken As CacheItem = Nothing
+                If CacheItemList.TryTake(taken) Then
+                    If taken.ExpiryDateTime <= Date.Now Then Continue For
+                    CacheItemList.Add(taken)
+                End If
             Next
 
             'look for potential cache match (MOST RECENT FIRST)
