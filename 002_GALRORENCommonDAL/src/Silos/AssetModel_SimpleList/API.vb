@@ -38,8 +38,10 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
         Try
             'remove expired items from cache
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            Dim takenItem As CacheItem = Nothing
+            For i As Integer = 1 To CacheItemList.Count
+                If Not CacheItemList.TryTake(takenItem) Then Exit For
+                If takenItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(takenItem)
             Next
 
             'look for potential cache match (MOST RECENT FIRST)
