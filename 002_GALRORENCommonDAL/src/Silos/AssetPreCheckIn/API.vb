@@ -45,9 +45,18 @@ Namespace Silos.AssetPreCheckIn
 
             Try
                 'Remove expired items first
-                For Each item In (From item2 In CacheItemList Where item2.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
-                Next
+                If CacheItemList.Any(Function(item2) item2.ExpiryDateTime <= Date.Now) Then
+                    Dim keepItems As New List(Of CacheItem)
+                    Dim takenItem As CacheItem = Nothing
+                    While CacheItemList.TryTake(takenItem)
+                        If takenItem.ExpiryDateTime > Date.Now Then
+                            keepItems.Add(takenItem)
+                        End If
+                    End While
+                    For Each item In keepItems
+                        CacheItemList.Add(item)
+                    Next
+                End If
 
                 'Check for existing item in cache
                 For Each item In (From item2 In CacheItemList Order By item2.ExpiryDateTime Descending)
