@@ -36,10 +36,9 @@ Public Class API
         APSV.LastActivityDateTime = System.DateTime.Now
 
         Try
-            For Each i As CacheItem In CacheItemList.Where(Function(ByVal ci As CacheItem) As Boolean
-                                                               Return ci.ExpiryDateTime <= DateTime.Now
-                                                           End Function)
-                CacheItemList.TryTake(i)
+            For n As Integer = 1 To CacheItemList.Count
+                Dim taken As CacheItem = Nothing
+                If CacheItemList.TryTake(taken) AndAlso taken.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(taken)
             Next
 
             ' Entries are tried latest expiry first, so when several match, the most recently
