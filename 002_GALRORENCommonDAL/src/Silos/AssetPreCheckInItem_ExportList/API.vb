@@ -41,8 +41,9 @@ Namespace Silos.AssetPreCheckInItem_ExportList
 
 			Try
 				'remove any expired cache items
-				For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim taken As CacheItem = Nothing
+					If CacheItemList.TryTake(taken) AndAlso taken.ExpiryDateTime > Date.Now Then CacheItemList.Add(taken)
 				Next
 
 				'sort cache items so most recent ones are 1st
