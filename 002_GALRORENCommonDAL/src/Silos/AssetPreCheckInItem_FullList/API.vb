@@ -55,9 +55,12 @@ Namespace Silos.AssetPreCheckInItem_FullList
                 '##########################################################################################################################################################################################
 
                 'Server version from memory.  May add db check for changes later on
-                For Each expiredItem As CacheItem In (From item In CacheItemList Where item.ExpiryDateTime <= Date.Now)
+                For scanIndex As Integer = 1 To CacheItemList.Count
                     'to free memory we will remove any objects that are expired
-                    CacheItemList.TryTake(expiredItem)
+                    Dim takenItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(takenItem) AndAlso takenItem.ExpiryDateTime > Date.Now Then
+                        CacheItemList.Add(takenItem)
+                    End If
                 Next
 
                 ''' Note the difference from the Auto Generated version - we are using  stored procedure parameter(s) rather than the filter parameter(s) to pick the obect!
