@@ -51,8 +51,11 @@ Namespace Silos.AssetPreCheckInItem_List
             Try
                 ' Expired entries are removed before the lookup, so an out-of-date result is not
                 ' handed back.
-                For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(expiredItem)
+                Dim itemCount As Integer = CacheItemList.Count
+                Dim takenItem As CacheItem = Nothing
+                For i As Integer = 1 To itemCount
+                    If Not CacheItemList.TryTake(takenItem) Then Exit For
+                    If takenItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(takenItem)
                 Next
 
                 ' Latest expiry first, so when several entries match, the newest one is used.
