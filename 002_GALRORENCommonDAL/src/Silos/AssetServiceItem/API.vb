@@ -37,8 +37,10 @@ Namespace Silos.AssetServiceItem
             APSV.LastActivityDateTime = DateTime.Now
             Try
                 '*** Expire old DB results***
-                For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For n = 1 To CacheItemList.Count
+                    Dim taken As CacheItem = Nothing
+                    If Not CacheItemList.TryTake(taken) Then Exit For
+                    If taken.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(taken)
                 Next
 
                 '*** Retrieve valid cache item ***
