@@ -36,7 +36,11 @@ Public Class API
         Try
 
             'Remove expired items
-            For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now) : CacheItemList.TryTake(item) : Next
+            For sweepIndex As Integer = 1 To CacheItemList.Count
+                Dim takenItem As CacheItem = Nothing
+                If Not CacheItemList.TryTake(takenItem) Then Exit For
+                If takenItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(takenItem)
+            Next
 
             'Look through the list of items that are mostly likely to find a match first to find a match quicker
             For Each item In CacheItemList.OrderByDescending(Function(i) i.ExpiryDateTime)
