@@ -42,8 +42,9 @@ Namespace Silos.AssetServiceItem_CodeAndFailureList
             Try
 
                 'purge expired cache entries
-                For Each item As CacheItem In CacheItemList.Where(Function(c As CacheItem) c.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Newest expiry first, so the most recently loaded matching entry is the one
