@@ -163,18 +163,18 @@ Namespace Silos.AssetServiceItem_CodeAndFailureList
                                      (_new.ServiceContractID Is Nothing OrElse If(_new.ServiceContractID Is Nothing, False, row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = _new.ServiceContractID)) AndAlso
                                      (_new.ServiceItemTypeID Is Nothing OrElse If(_new.ServiceItemTypeID Is Nothing, False, row.Field(Of Integer?)(Fields.SERVICEITEMTYPEID) = _new.ServiceItemTypeID))
                                Select row
+                    ' CopyToDataTable throws on an empty sequence. So when nothing matches, the entry
+                    ' gets a Clone instead: same columns, no rows.
+                    If filtered IsNot Nothing AndAlso filtered.Count > 0 Then
+                        _new.MasterData = filtered.CopyToDataTable
+                    Else
+                        _new.MasterData = MasterData.Clone
+                    End If
                 Catch ex As Exception
                     ' The message names the silo so the caller can tell which cache failed to
                     ' filter.
                     Throw New Exception("Linq filtering exception for AssetServiceItem_CodeAndFailureList", ex)
                 End Try
-                ' CopyToDataTable throws on an empty sequence. So when nothing matches, the entry
-                ' gets a Clone instead: same columns, no rows.
-                If filtered IsNot Nothing AndAlso filtered.Count > 0 Then
-                    _new.MasterData = filtered.CopyToDataTable
-                Else
-                    _new.MasterData = MasterData.Clone
-                End If
             Else
                 ' Copy takes schema and rows, so the new entry never shares its DataTable with
                 ' this one.
