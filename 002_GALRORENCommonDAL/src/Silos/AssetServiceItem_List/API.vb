@@ -49,8 +49,9 @@ Namespace Silos.AssetServiceItem_List
 
             Try
                 'remove all expired cache entries from the collection
-                For Each item In CacheItemList.Where(Function(cacheEntry) cacheEntry.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
                 'harvest an existing cache entry (if any) that matches the required fields
                 For Each item In CacheItemList.OrderByDescending(Function(cacheEntry) cacheEntry.ExpiryDateTime)
