@@ -57,6 +57,8 @@ Namespace Silos.AssetServiceItem_Refresh
                 Dim executionID = Date.Now.Ticks
 
                 Try
+                    ' A fresh builder per run, so Information holds only this run's messages.
+                    _infoMessage = New StringBuilder
                     If Not sqlConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(sqlConn.ConnectionError)
                     End If
@@ -71,8 +73,6 @@ Namespace Silos.AssetServiceItem_Refresh
 
                     sqlCmd.Parameters.AddRange(procParams.ToArray)
 
-                    ' A fresh builder per run, so Information holds only this run's messages.
-                    _infoMessage = New StringBuilder
                     ' Attached before executing so informational messages from the procedure, such
                     ' as PRINT output, are collected.
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
