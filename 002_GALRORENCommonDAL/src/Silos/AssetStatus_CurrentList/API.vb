@@ -60,8 +60,12 @@ Public Class API
 
         Try
 
-            For Each expiredItem As CacheItem In Me.CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                Me.CacheItemList.TryTake(expiredItem)
+            Dim itemCount As Integer = Me.CacheItemList.Count
+            For itemIndex As Integer = 1 To itemCount
+                Dim takenItem As CacheItem = Nothing
+                If Me.CacheItemList.TryTake(takenItem) AndAlso takenItem.ExpiryDateTime > Date.Now Then
+                    Me.CacheItemList.Add(takenItem)
+                End If
             Next
 
             ' Entries with the latest expiry are tried first, so the most recently loaded match
