@@ -42,10 +42,10 @@ Public Class API
 
         Try
             'remove expired cache items
-            For Each item In (From ci As CacheItem In CacheItemList
-                              Where ci.ExpiryDateTime <= Date.Now)
-                Dim item2 As CacheItem = item
-                CacheItemList.TryTake(item2)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item2 As CacheItem = Nothing
+                If Not CacheItemList.TryTake(item2) Then Exit For
+                If item2.ExpiryDateTime > Date.Now Then CacheItemList.Add(item2)
             Next
 
             'get latest un-expired cache item
