@@ -69,6 +69,7 @@ Public Class API
 			Dim conn As New GALROREN.Common.DAL.Framework.Connection
 			Dim sprocComm As New SqlCommand
 			Dim startTicks As Long = DateTime.Now.Ticks
+			_infoMessage = New StringBuilder
 			Try
 				If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 					' Rethrown so the general catch records the connection error in the result.
@@ -79,7 +80,6 @@ Public Class API
 				sprocComm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17127)
 				sprocComm.CommandText = procResult.ProcName
 				sprocComm.Parameters.AddRange(parameterList.ToArray)
-				_infoMessage = New StringBuilder
 				' Attached before the procedure runs, so messages raised during it are captured.
 				AddHandler sprocComm.Connection.InfoMessage, New SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)
 				sprocComm.ExecuteNonQuery()
