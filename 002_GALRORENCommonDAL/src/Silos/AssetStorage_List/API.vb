@@ -36,8 +36,10 @@ Public Class API
 
     Try
 
-      For Each expiredItem In CacheItemList.Where(Function(cacheItem) cacheItem.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim headItem As CacheItem = Nothing
+        If Not CacheItemList.TryTake(headItem) Then Exit For
+        If headItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(headItem)
       Next
 
       ' Newest expiry first, so the most recently fetched matching entry wins.
