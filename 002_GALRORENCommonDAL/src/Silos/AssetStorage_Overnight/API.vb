@@ -47,6 +47,7 @@ Public Class API
             Dim Conn As New Connection
             Dim Cmd As New SqlClient.SqlCommand
             Dim CurrentTicks As Long = Date.Now.Ticks
+            _infoMessage = New StringBuilder
             Try
                 ' OpenConn reports failure by returning False, so it is turned into an exception
                 ' to reach the general catch.
@@ -64,7 +65,6 @@ Public Class API
 
                 ' Reset on each run and hooked up before ExecuteNonQuery, so server messages
                 ' printed during the procedure are collected.
-                _infoMessage = New StringBuilder
                 AddHandler Cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 Cmd.ExecuteNonQuery()
                 ' Reached only when the procedure completed, and skipped when IsWeb is set.
