@@ -56,8 +56,13 @@ Public Class API
         Try
 
             'We start off by purging all expired caches, including MaxRows caches.
-            For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            Dim keptItems As New List(Of CacheItem)
+            Dim takenItem As CacheItem = Nothing
+            While CacheItemList.TryTake(takenItem)
+                If takenItem.ExpiryDateTime > Date.Now Then keptItems.Add(takenItem)
+            End While
+            For Each item In keptItems
+                CacheItemList.Add(item)
             Next
 
             'We look for the first in date order, most recent, cache for same parameters. It might be a MaxRows cache.
@@ -99,7 +104,7 @@ Public Class API
                 ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17701)
                 ci.MaxRows = APSV.DataLayer.GetMaxRows(17701)
                 Dim cn As New Connection
-                Dim cmd As SqlCommand
+                Dim cmd As SqlCommand = Nothing
                 Dim da As New SqlDataAdapter
                 Dim dt As New DataTable
                 Dim trackingID As Long = Date.Now.Ticks
@@ -147,6 +152,7 @@ Public Class API
                 Finally
                     If cn IsNot Nothing Then cn.CloseConn()
                     cn.Dispose()
+                    cmd?.Dispose()
                     da.Dispose()
                 End Try
 
