@@ -45,8 +45,11 @@ Namespace Silos.AssetType_ForeignAssetDecisionInProgress
 
             Try
 
-                For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                Dim pendingCount As Integer = CacheItemList.Count
+                For i As Integer = 1 To pendingCount
+                    Dim taken As CacheItem = Nothing
+                    If Not CacheItemList.TryTake(taken) Then Exit For
+                    If taken.ExpiryDateTime > Date.Now Then CacheItemList.Add(taken)
                 Next
 
                 ' Newest expiry first, so the most recently cached entry for this ClientID is
