@@ -55,8 +55,9 @@ Public Class API
         Try
 
             ' Expired items are removed before the lookup, so a stale item is never returned.
-            For Each item As CacheItem In (From item2 As CacheItem In CacheItemList Where item2.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim taken As CacheItem = Nothing
+                If CacheItemList.TryTake(taken) AndAlso taken.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(taken)
             Next
 
             ' Latest expiry first, so the most recently fetched match wins. In both branches an
