@@ -72,8 +72,12 @@ Public Class API
 
 
             ' Expired items are removed before the lookup, so a stale item is never returned.
-            For Each item As CacheItem In (From item2 As CacheItem In CacheItemList Where item2.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item)
+            Dim itemCount As Integer = CacheItemList.Count
+            For i As Integer = 1 To itemCount
+                Dim taken As CacheItem = Nothing
+                If CacheItemList.TryTake(taken) AndAlso taken.ExpiryDateTime > DateTime.Now Then
+                    CacheItemList.Add(taken)
+                End If
             Next
 
             ' Latest expiry first, so the most recently fetched match wins.
