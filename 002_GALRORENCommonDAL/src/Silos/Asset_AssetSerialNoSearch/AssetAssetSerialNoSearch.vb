@@ -69,8 +69,11 @@ Public Class API
 
             ' --- Expire cache(s) - by timespan and/or reloads ---
 
-            For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For _Index As Integer = 1 To CacheItemList.Count
+                Dim _Item As CacheItem = Nothing
+                If Not CacheItemList.TryTake(_Item) Then Exit For
+                If _Item.ExpiryDateTime <= Date.Now Then Continue For
+                CacheItemList.Add(_Item)
             Next
 
             ' --- Attempt to retrieve cache and return if successful ---
