@@ -66,6 +66,7 @@ Public Class API
             Using _Connection As New Connection, _Command As New SqlCommand
 
                 Dim _QueryStartTimeTicks As Long = Date.Now.Ticks
+                _InfoMessage = New StringBuilder
 
                 Try
 
@@ -84,7 +85,6 @@ Public Class API
 
                     ' --- Capture print statements ---
 
-                    _InfoMessage = New StringBuilder
                     ' The handler must be attached before execution, or PRINT output and
                     ' low-severity messages raised during the call are lost. Errors of higher
                     ' severity arrive as SqlException instead.
