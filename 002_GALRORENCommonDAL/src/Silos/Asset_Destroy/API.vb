@@ -74,6 +74,8 @@ Public Class API
             Dim dBCmd As New SqlClient.SqlCommand
             '- get the time 
             Dim timeCommandExecuted As Long = DateTime.Now.Ticks
+            '- new message handler
+            _infoMessage = New Text.StringBuilder
             ' The start time was taken before connecting, so the reported timing includes connect
             ' time.
             Try
@@ -94,8 +96,6 @@ Public Class API
                 dBCmd.CommandText = procData.ProcName
                 '- add the parameter to the command
                 dBCmd.Parameters.AddRange(dBParamList.ToArray)
-                '- new message handler
-                _infoMessage = New Text.StringBuilder
 
                 '- add the subroutine to handle the print statements
                 AddHandler dBCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
