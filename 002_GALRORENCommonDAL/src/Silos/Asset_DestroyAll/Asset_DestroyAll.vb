@@ -73,6 +73,8 @@ Public Class API
             ' timeCommandExecuted was taken before the connection opens, so the timing given to
             ' Finalise includes connect time.
             Try
+                '- new message handler
+                _infoMessage = New Text.StringBuilder
                 '- get the connection from the pool
                 If Not dBConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     '- open failed, throw an exception to hit the catch
@@ -90,8 +92,6 @@ Public Class API
                 dBCmd.CommandText = procData.ProcName
                 '- add the parameter to the command
                 dBCmd.Parameters.AddRange(dBParamList.ToArray)
-                '- new message handler
-                _infoMessage = New Text.StringBuilder
 
                 '- add the subroutine to handle the print statements
                 AddHandler dBCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
