@@ -50,8 +50,10 @@ Public Class API
             Try
 
 
-                For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                Dim taken As CacheItem = Nothing
+                For i As Integer = 1 To CacheItemList.Count
+                    If Not CacheItemList.TryTake(taken) Then Exit For
+                    If taken.ExpiryDateTime > Date.Now Then CacheItemList.Add(taken)
                 Next
 
                 ' Latest expiry first, so when several entries match, the one that expires last is
