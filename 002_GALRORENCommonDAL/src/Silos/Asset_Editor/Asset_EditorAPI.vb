@@ -47,8 +47,13 @@ Namespace Silos.Asset_Editor
 
       Try
         'remove expired items
-        For Each item As CacheItem In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(item)
+        Dim kept As New List(Of CacheItem)
+        Dim taken As CacheItem = Nothing
+        While CacheItemList.TryTake(taken)
+          If taken.ExpiryDateTime > Date.Now Then kept.Add(taken)
+        End While
+        For Each item As CacheItem In kept
+          CacheItemList.Add(item)
         Next
 
         'find the newest cache Item to match the params
