@@ -46,8 +46,9 @@ Namespace Silos.Asset_Export
             Dim errLocation As String = Nothing
             APSV.LastActivityDateTime = DateTime.Now
             Try
-                For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim taken As CacheItem = Nothing
+                    If CacheItemList.TryTake(taken) AndAlso taken.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(taken)
                 Next
 
                 ' Entries are checked newest expiry first, so the most recently cached match wins.
