@@ -61,6 +61,10 @@ Namespace Silos.Asset_FindAndReplace
 
                 Try
 
+                    ' A new buffer is created per call, so Information holds only this run's
+                    ' server messages.
+                    _infoMessage = New Text.StringBuilder
+
                     If Not xConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         ' This is caught by the general Catch below, so a failed open still
                         ' returns a result.
@@ -75,9 +79,6 @@ Namespace Silos.Asset_FindAndReplace
 
                     xCmd.CommandText = xProcData.ProcName
                     xCmd.Parameters.AddRange(xArgs.ToArray)
-                    ' A new buffer is created per call, so Information holds only this run's
-                    ' server messages.
-                    _infoMessage = New Text.StringBuilder
 
                     AddHandler xCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
