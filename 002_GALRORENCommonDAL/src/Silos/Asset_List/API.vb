@@ -97,9 +97,13 @@ Namespace Silos.Asset_List
                 ' below.
                 Dim cacheExpiredItems = From item In Me.CacheItemList Where item.ExpiryDateTime <= Date.Now
 
-                For Each expiredItem In cacheExpiredItems
-                    Me.CacheItemList.TryTake(expiredItem)
-                Next
+                If cacheExpiredItems.Any Then
+                    Dim takenItem As CacheItem = Nothing
+                    For i = 1 To Me.CacheItemList.Count
+                        If Not Me.CacheItemList.TryTake(takenItem) Then Exit For
+                        If takenItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(takenItem)
+                    Next
+                End If
 
                 'look in cache
                 For Each cacheItemFromCache In (From item In Me.CacheItemList Order By item.ExpiryDateTime Descending)
