@@ -48,6 +48,7 @@ Namespace Silos.Asset_MergeDuplicate
 				Dim conn As New Framework.Connection
 				Dim comm As New SqlClient.SqlCommand
 				Dim startTickCount As Long = DateTime.Now.Ticks
+				_infoMessage = New Text.StringBuilder
 				Try
 
 					If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -60,7 +61,6 @@ Namespace Silos.Asset_MergeDuplicate
 					comm.CommandText = procResult.ProcName
 					comm.Parameters.AddRange(parameters.ToArray)
 
-					_infoMessage = New Text.StringBuilder
 					AddHandler comm.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 					comm.ExecuteNonQuery()
