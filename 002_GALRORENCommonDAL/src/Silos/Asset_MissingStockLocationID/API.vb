@@ -63,8 +63,10 @@ Namespace Silos.Asset_MissingStockLocationID
 
             Try
                 'First,  remove objects from the cache list that have expired...
-                For Each item In CacheItemList.Where(Function(c) c.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim takenItem As CacheItem = Nothing
+                    If Not CacheItemList.TryTake(takenItem) Then Exit For
+                    If takenItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(takenItem)
                 Next
 
                 'Next,  attempt to find a suitable cache item...
