@@ -43,7 +43,13 @@ Namespace Silos.Asset_OverviewList
             Try
                 'clean up expired items
                 For Each item As CacheItem In From cached As CacheItem In CacheItemList Where cached.ExpiryDateTime <= Date.Now
-                    CacheItemList.TryTake(item)
+                    ' TryTake only removes the head, so items ahead of the expired one are re-added.
+                    Dim taken As CacheItem = Nothing
+                    For attempt As Integer = 1 To CacheItemList.Count
+                        If Not CacheItemList.TryTake(taken) Then Exit For
+                        If taken Is item Then Exit For
+                        CacheItemList.Add(taken)
+                    Next
                 Next
 
                 ' The latest-expiring entries are tried first, so the freshest usable entry wins.
