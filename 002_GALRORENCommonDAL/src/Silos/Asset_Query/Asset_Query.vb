@@ -39,8 +39,11 @@ Namespace Silos.Asset_Query
             APSV.LastActivityDateTime = Date.Now
             Try
                 'clean up expired items
-                For Each item As CacheItem In From cached As CacheItem In CacheItemList Where cached.ExpiryDateTime <= Date.Now
-                    CacheItemList.TryTake(item)
+                Dim pendingCount As Integer = CacheItemList.Count
+                For pendingIndex As Integer = 1 To pendingCount
+                    Dim taken As CacheItem = Nothing
+                    If Not CacheItemList.TryTake(taken) Then Exit For
+                    If taken.ExpiryDateTime > Date.Now Then CacheItemList.Add(taken)
                 Next
 
                 ' The latest-expiring entries are tried first, so the freshest match wins.
