@@ -48,6 +48,9 @@ Namespace Silos.Asset_Refresh
         With New SqlCommand
           ' Taken before the connection opens, so the recorded duration includes connecting.
           Dim startTime As Long = Date.Now.Ticks
+          ' A fresh builder for each call, created before the handler is attached, so only this
+          ' run's messages are collected.
+          _infoMessage = New StringBuilder
           Try
             If Not DAC.OpenConn(Me._appDbCredentials.Server, Me._appDbCredentials.Database, Me._appDbCredentials.UserName, Me._appDbCredentials.Password) Then Throw New Exception(DAC.ConnectionError)
             .Connection = DAC.Conn
@@ -55,9 +58,6 @@ Namespace Silos.Asset_Refresh
             .CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(19275))
             .CommandText = result.ProcName
             .Parameters.AddRange(SQLParameters.ToArray)
-            ' A fresh builder for each call, created before the handler is attached, so only this
-            ' run's messages are collected.
-            _infoMessage = New StringBuilder
             AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage
             .ExecuteNonQuery()
             result.Finalise(msg, startTime)
