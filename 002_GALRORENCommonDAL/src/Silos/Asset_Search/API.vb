@@ -37,8 +37,9 @@ Namespace Silos.Asset_Search
 
       Try
         'purge any expired cache entries
-        For Each emptyCacheItem As CacheItem In (From item As CacheItem In Me.CacheItemList Where item.ExpiryDateTime <= Date.Now)
-          Me.CacheItemList.TryTake(emptyCacheItem)
+        For i As Integer = 1 To Me.CacheItemList.Count
+          Dim takenItem As CacheItem = Nothing
+          If Me.CacheItemList.TryTake(takenItem) AndAlso takenItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(takenItem)
         Next
         ' Latest expiry first, so the most recently fetched matching entry wins.
         For Each cachedItem As CacheItem In (From item As CacheItem In Me.CacheItemList Order By item.ExpiryDateTime Descending)
