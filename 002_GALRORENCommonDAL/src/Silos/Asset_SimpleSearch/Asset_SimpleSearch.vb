@@ -84,9 +84,16 @@ Namespace Silos.Asset_SimpleSearch
                     webLoginName = dbUserCacheItem.Data.Rows(0).Field(Of String)(DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
                 End If
 
-                For Each item As CacheItem In (From a In CacheItemList Where a.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
-                Next
+                ' TryTake removes the next item rather than a chosen one, so each item is taken
+                ' once and only the unexpired ones are added back.
+                Dim purgeNow As DateTime = DateTime.Now
+                If CacheItemList.Any(Function(a) a.ExpiryDateTime <= purgeNow) Then
+                    For i As Integer = 1 To CacheItemList.Count
+                        Dim taken As CacheItem = Nothing
+                        If Not CacheItemList.TryTake(taken) Then Exit For
+                        If taken.ExpiryDateTime > purgeNow Then CacheItemList.Add(taken)
+                    Next
+                End If
 
                 ' Sorted by newest expiry first, so the most recently cached match wins.
                 For Each item As CacheItem In (From a In CacheItemList Order By a.ExpiryDateTime Descending)
