@@ -47,8 +47,9 @@ Namespace Silos.Asset_StockCageList
 
             Try
 
-                For Each item As CacheItem In (From a In CacheItemList Where a.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                Dim takenItem As CacheItem = Nothing
+                For takeIndex As Integer = 1 To CacheItemList.Count
+                    If CacheItemList.TryTake(takenItem) AndAlso takenItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(takenItem)
                 Next
 
                 For Each item As CacheItem In (From a In CacheItemList Order By a.ExpiryDateTime Descending)
