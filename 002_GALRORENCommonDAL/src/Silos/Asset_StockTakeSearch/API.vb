@@ -111,9 +111,11 @@ Public Class API
 
 #Region "ExpireCache"
       'expire cache items from the cache master list
-      For Each item In From itm In CacheItemList
-                      Where itm.ExpiryDateTime <= DateTime.Now
-        CacheItemList.TryTake(item) 'remove the item
+      Dim expiryCheckTime As DateTime = DateTime.Now
+      For takeIndex As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If Not CacheItemList.TryTake(item) Then Exit For
+        If item.ExpiryDateTime > expiryCheckTime Then CacheItemList.Add(item) 'keep the unexpired item
       Next
 #End Region
 
