@@ -36,8 +36,11 @@ Public Class API
 
     Try
       ' Remove any expired items from cache
-      For Each item In (From cachedItem In CacheItemList Where cachedItem.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim takenItem As CacheItem = Nothing
+        If CacheItemList.TryTake(takenItem) AndAlso takenItem.ExpiryDateTime > Date.Now Then
+          CacheItemList.Add(takenItem)
+        End If
       Next
 
       ' Check whether need to retrieve data from DB or not ('via cache' or 'ignore cache')
