@@ -46,6 +46,8 @@ Public Class API
       Dim dbConn As New Framework.Connection
       Dim command As New SqlCommand()
       Dim dbQueryID As Long = DateTime.Now.Ticks
+      'Initialise the Information property (we store any PRINT messages from the executed query in the information property)
+      _infoMessage = New StringBuilder()
 
       Try
         If Not dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -59,8 +61,6 @@ Public Class API
         command.CommandText = result.ProcName
         'Add the parameters to the command object
         command.Parameters.AddRange(params.ToArray)
-        'Initialise the Information property (we store any PRINT messages from the executed query in the information property)
-        _infoMessage = New StringBuilder()
         'Hook up an event handler to the InfoMessage event
         AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
