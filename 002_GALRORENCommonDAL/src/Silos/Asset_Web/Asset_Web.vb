@@ -88,8 +88,9 @@ Public Class API
             End If
 
             'remove expired items
-            For Each item As CacheItem In CacheItemList.Where(Function(expiredItem) expiredItem.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For takeIndex As Integer = 1 To CacheItemList.Count
+                Dim takenItem As CacheItem = Nothing
+                If CacheItemList.TryTake(takenItem) AndAlso takenItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(takenItem)
             Next
 
             'look for cached item moving down the list to maximise cache effectiveness by seeing if there is a max rows cache present containing the wanted info
