@@ -89,8 +89,9 @@ Public Class API
             End If
 
             'remove expired items
-            For Each item As CacheItem In CacheItemList.Where(Function(expiredItem) expiredItem.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             'look for cached item moving down the list to maximise cache effectiveness by seeing if there is a max rows cache present containing the wanted info
