@@ -41,11 +41,17 @@ Public Class API
         Try
 
             'EXPIRE ANY STALE CACHE RELATED TO THIS PROC
-            For Each item As CacheItem In (From i As CacheItem In CacheItemList Where i.ExpiryDateTime <= DateTime.Now)
+            Dim expiryCheck As DateTime = DateTime.Now
+            Dim keptItems As New List(Of CacheItem)
+            Dim takenItem As CacheItem = Nothing
+            While CacheItemList.TryTake(takenItem)
 
                 ' Entries whose expiry time has passed, including one expiring exactly now, are
                 ' dropped before any lookup.
-                CacheItemList.TryTake(item)
+                If takenItem.ExpiryDateTime > expiryCheck Then keptItems.Add(takenItem)
+            End While
+            For Each item As CacheItem In keptItems
+                CacheItemList.Add(item)
             Next
 
             'FIND ANY CACHE OF THIS PROC WITH TIME REMAINING BEFORE EXPIRY
