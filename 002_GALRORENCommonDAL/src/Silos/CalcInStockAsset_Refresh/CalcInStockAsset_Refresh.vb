@@ -57,6 +57,9 @@ Public Class API
 
             Try
 
+                ' A fresh builder per run keeps earlier runs' messages out of this result.
+                _infoMessage = New System.Text.StringBuilder
+
                 If d.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
 
                     Throw New System.Exception(d.ConnectionError)
@@ -70,8 +73,6 @@ Public Class API
                 cmd.CommandText = ProcResult.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
 
-                ' A fresh builder per run keeps earlier runs' messages out of this result.
-                _infoMessage = New System.Text.StringBuilder
                 AddHandler cmd.Connection.InfoMessage, New Microsoft.Data.SqlClient.SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)
 
                 ' PRINT output and low-severity messages raised while this runs arrive through
