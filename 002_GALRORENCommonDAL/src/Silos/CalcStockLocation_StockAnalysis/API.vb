@@ -55,8 +55,11 @@ Namespace Silos.CalcStockLocation_StockAnalysis
             Try
 
                 'remove expired item from cache
-                For Each item As CacheItem In Me.CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now())
-                    Me.CacheItemList.TryTake(item)
+                Dim expiryCheckDateTime As Date = Date.Now()
+                For takeIndex As Integer = 1 To Me.CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If Not Me.CacheItemList.TryTake(item) Then Exit For
+                    If item.ExpiryDateTime > expiryCheckDateTime Then Me.CacheItemList.Add(item)
                 Next
 
                 'try to find data in cache
