@@ -129,11 +129,11 @@ Namespace Silos.CalcStockLocation_StockAnalysis
                                          AndAlso If(cacheItem.IsAllDestructionApproved = True, If(cacheItem.IsAllDestructionApproved = True AndAlso row.Field(Of Boolean)(Fields.ISALLDESTRUCTIONAPPROVED) = True, True, False), True) _
                                          AndAlso If(cacheItem.IsAllDispatchApproved = True, If(cacheItem.IsAllDispatchApproved = True AndAlso row.Field(Of Boolean)(Fields.ISALLDISPATCHAPPROVED) = True, True, False), True) _
                                          AndAlso If(cacheItem.HasAsset = True, If(cacheItem.HasAsset = True AndAlso row.Field(Of Boolean)(Fields.HASASSET) = True, True, False), True)
-                                   Select row)
+                                   Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for CalcStockLocation_StockAnalysis", ex)
                 End Try
-                ' The query is deferred: Count runs it once and CopyToDataTable runs it again.
+                ' The query has already run inside the Try, so Count and CopyToDataTable read the list.
                 If whereClause IsNot Nothing AndAlso whereClause.Count > 0 Then
                     cacheItem.MasterData = whereClause.CopyToDataTable
                 Else
