@@ -55,6 +55,9 @@ Public Class API
             Dim cmd As New Microsoft.Data.SqlClient.SqlCommand
             Dim StartMs As Long = DateTime.Now.Ticks
 
+            ' Replaced on every run so this result carries only its own messages.
+            _infoMessage = New System.Text.StringBuilder
+
             Try
 
                 If d.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
@@ -70,8 +73,6 @@ Public Class API
                 cmd.CommandText = ProcResult.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
 
-                ' Replaced on every run so this result carries only its own messages.
-                _infoMessage = New System.Text.StringBuilder
                 AddHandler cmd.Connection.InfoMessage, New Microsoft.Data.SqlClient.SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)
 
                 ' Any PRINT or low-severity message the procedure raises during this call lands in
