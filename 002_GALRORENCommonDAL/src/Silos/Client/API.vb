@@ -59,9 +59,14 @@ Public Class API
 
         Try
 
-            For Each _cacheItem In (From item In CacheItemList Where item.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(_cacheItem)
-            Next
+            If CacheItemList.Any(Function(item) item.ExpiryDateTime <= Date.Now) Then
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim _takenItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(_takenItem) AndAlso _takenItem.ExpiryDateTime > Date.Now Then
+                        CacheItemList.Add(_takenItem)
+                    End If
+                Next
+            End If
 
 #Disable Warning BC42016 ' Implicit conversion from 'DateTime' to 'Long'.
             ' Newest expiry first. The first item whose ClientID matches is reused, whether or not
