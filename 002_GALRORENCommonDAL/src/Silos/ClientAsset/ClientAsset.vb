@@ -34,9 +34,13 @@ Namespace Silos.ClientAsset
             APSV.LastActivityDateTime = Date.Now
             Try
 
-                For Each item As CacheItem In (From i In CacheItemList Where i.ExpiryDateTime <= Date.Now)
-                    Dim cacheItemToRemove As CacheItem = item
-                    CacheItemList.TryTake(cacheItemToRemove)
+                For Each item As CacheItem In (From i In CacheItemList Where i.ExpiryDateTime <= Date.Now).ToList()
+                    Dim cacheItemToRemove As CacheItem = Nothing
+                    For n As Integer = 1 To CacheItemList.Count
+                        If Not CacheItemList.TryTake(cacheItemToRemove) Then Exit For
+                        If cacheItemToRemove Is item Then Exit For
+                        CacheItemList.Add(cacheItemToRemove)
+                    Next
                 Next
 
                 For Each item As CacheItem In (From i In CacheItemList Order By i.ExpiryDateTime Descending)
