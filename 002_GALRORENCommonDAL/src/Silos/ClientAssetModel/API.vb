@@ -48,8 +48,13 @@ Namespace Silos.ClientAssetModel
       APSV.LastActivityDateTime = Date.Now
       Try
 
-        For Each cachedItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(cachedItem)
+        Dim keptItems As New List(Of CacheItem)
+        Dim takenItem As CacheItem = Nothing
+        Do While CacheItemList.TryTake(takenItem)
+          If takenItem.ExpiryDateTime > Date.Now Then keptItems.Add(takenItem)
+        Loop
+        For Each keptItem In keptItems
+          CacheItemList.Add(keptItem)
         Next
 
         ' Newest expiry first, so the most recently fetched entry for this client is reused.
