@@ -12,7 +12,7 @@ Namespace Silos.ClientAssetType
   Public Class API
     Private ReadOnly _appDbCredentials As GALROREN.Common.DAL.Framework.AppDBCredentials
     ''' <summary>
-    ''' Buffer that collects server messages for the current Execute call.
+    ''' Not used by Execute, which collects server messages in a buffer of its own for each call.
     ''' </summary>
     Private _infoMessage As Text.StringBuilder
 
@@ -62,6 +62,9 @@ Namespace Silos.ClientAssetType
         ' even when opening fails.
         Dim cmd As New SqlCommand
         Dim started As Long = Date.Now.Ticks
+        ' A new buffer for each call, held locally so that calls on the same instance do not share it.
+        Dim infoMessage As New Text.StringBuilder
+        Dim infoHandler As SqlInfoMessageEventHandler = Sub(sender, e) infoMessage.AppendLine(e.Message)
 
         Try
           If Not oConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(oConnection.ConnectionError)
@@ -70,10 +73,9 @@ Namespace Silos.ClientAssetType
           cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20159)
           cmd.CommandText = result.ProcName
           cmd.Parameters.AddRange(Parameters.ToArray)
-          ' A new buffer for each call. The handler is attached before execution so PRINT and
+          ' The handler is attached before execution so PRINT and
           ' low-severity messages are captured.
-          _infoMessage = New Text.StringBuilder
-          AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+          AddHandler cmd.Connection.InfoMessage, infoHandler
           cmd.ExecuteNonQuery()
           If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(20159)
           result.Finalise(errorMessage, started)
@@ -83,11 +85,11 @@ Namespace Silos.ClientAssetType
           result.Finalise(errorMessage, started, Nothing, ex)
         Finally
           ' Set in Finally so messages received before a failure are still returned.
-          result.Information = _infoMessage
+          result.Information = infoMessage
           ' Detaching the handler stops later use of this connection from writing into this
           ' buffer.
           If cmd.Connection IsNot Nothing Then
-            RemoveHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+            RemoveHandler cmd.Connection.InfoMessage, infoHandler
           End If
           ' Caches are cleared even when the procedure fails.
           CacheExpiry.ExpireProcessRelatedCache()
