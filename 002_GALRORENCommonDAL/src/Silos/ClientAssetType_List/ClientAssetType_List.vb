@@ -38,9 +38,13 @@ Namespace Silos.ClientAssetType_List
 
                 ' Expiry is compared with the current time, so an item whose ExpiryDateTime equals
                 ' now already counts as expired.
-                For Each item As CacheItem In (From i In CacheItemList Where i.ExpiryDateTime <= Date.Now)
-                    Dim cacheItemToRemove As CacheItem = item
-                    CacheItemList.TryTake(cacheItemToRemove)
+                Dim cacheItemCount As Integer = CacheItemList.Count
+                For index As Integer = 1 To cacheItemCount
+                    Dim cacheItemToRemove As CacheItem = Nothing
+                    If CacheItemList.TryTake(cacheItemToRemove) Then
+                        If cacheItemToRemove.ExpiryDateTime <= Date.Now Then Continue For
+                        CacheItemList.Add(cacheItemToRemove)
+                    End If
                 Next
 
                 ' The latest expiry is tried first, so when several entries match, the most
