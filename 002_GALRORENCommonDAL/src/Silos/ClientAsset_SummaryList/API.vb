@@ -49,9 +49,13 @@ Public Class API
         ' never shown.
         Try
             'remove expired items
-            For Each item As CacheItem In (From ci As CacheItem In Me.CacheItemList Where ci.ExpiryDateTime <= Date.Now)
-                Dim removeItem As CacheItem = item
-                Me.CacheItemList.TryTake(removeItem)
+            Dim keptItems As New System.Collections.Generic.List(Of CacheItem)
+            Dim takenItem As CacheItem = Nothing
+            While Me.CacheItemList.TryTake(takenItem)
+                If takenItem.ExpiryDateTime > Date.Now Then keptItems.Add(takenItem)
+            End While
+            For Each item As CacheItem In keptItems
+                Me.CacheItemList.Add(item)
             Next
 
             'get latest cache item
