@@ -37,10 +37,9 @@ Namespace Silos.ClientBadgeLabel
       GALROREN.Common.Helpers.APSV.LastActivityDateTime = Date.Now()
       Try
         '// Remove expired cached items
-        For Each item In (From cached As CacheItem In CacheItemList
-                          Where cached.ExpiryDateTime <= Date.Now())
-              Dim cache As CacheItem = item
-              CacheItemList.TryTake(cache)
+        For i As Integer = 1 To CacheItemList.Count
+              Dim cache As CacheItem = Nothing
+              If CacheItemList.TryTake(cache) AndAlso cache.ExpiryDateTime > Date.Now() Then CacheItemList.Add(cache)
         Next
         '// Find the first cached item that has sufficient rows and any additional rows that we need to satisfy the user's criteria
         For Each item In (From cached As CacheItem In CacheItemList
