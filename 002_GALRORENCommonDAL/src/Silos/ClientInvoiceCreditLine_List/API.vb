@@ -38,7 +38,10 @@ Public Class API
 	
 		APSV.LastActivityDateTime = DateTime.Now
 		Try
-			For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now) : Dim CacheItem1 As CacheItem : CacheItemList.TryTake(CacheItem1) : Next
+			For i As Integer = 1 To CacheItemList.Count
+				Dim CacheItem1 As CacheItem = Nothing
+				If CacheItemList.TryTake(CacheItem1) AndAlso CacheItem1.ExpiryDateTime > Date.Now Then CacheItemList.Add(CacheItem1)
+			Next
 
         	' Latest expiry comes first, so the freshest item for the same ClientInvoiceID wins. A
         	' max-rows item is reused as is, without refetching.
