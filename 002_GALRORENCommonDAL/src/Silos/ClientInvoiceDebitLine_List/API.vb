@@ -47,8 +47,9 @@ Public Class API
 		' never shown.
 		Try
 			'remove expired cache 
-			For Each ci In CacheItemList.Where(Function(item) CBool(item.ExpiryDateTime <= Date.Now))
-				CacheItemList.TryTake(ci)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim ci As CacheItem = Nothing
+				If CacheItemList.TryTake(ci) AndAlso Not CBool(ci.ExpiryDateTime <= Date.Now) Then CacheItemList.Add(ci)
 			Next
 
 			'check nonmaxrows cache exists 
