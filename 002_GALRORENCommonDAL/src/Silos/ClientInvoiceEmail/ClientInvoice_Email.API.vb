@@ -53,8 +53,9 @@ Namespace Silos.ClientInvoiceEmail
 
         ' b4 anything else, clear expired items from cache
         '
-        For Each item In (From item1 In CacheItemList Where item1.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(item)
+        Dim taken As CacheItem = Nothing
+        For i = 1 To CacheItemList.Count
+          If CacheItemList.TryTake(taken) AndAlso taken.ExpiryDateTime > Date.Now Then CacheItemList.Add(taken)
         Next
         ' Newest expiry first, so when several items match the same invoice, the most recently
         ' cached one wins.
