@@ -44,8 +44,12 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
 
         Try
-            For Each expiredItem In CacheItemList.Where(Function(ItemFunc) ItemFunc.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(expiredItem)
+            Dim expiryCheckTime As Date = Date.Now
+            Dim queuedItem As CacheItem = Nothing
+            For pass As Integer = 1 To CacheItemList.Count
+                If CacheItemList.TryTake(queuedItem) AndAlso queuedItem.ExpiryDateTime > expiryCheckTime Then
+                    CacheItemList.Add(queuedItem)
+                End If
             Next
 
             ' Latest expiry comes first, so when several items match, the most recently loaded one
