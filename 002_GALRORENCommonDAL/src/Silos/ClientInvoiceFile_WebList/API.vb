@@ -101,8 +101,9 @@ Public Class API
             '**********************************************************************************************
             'Expired caches are only removed when [Get] is invoked
             '**********************************************************************************************
-            For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(expiredItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim expiredItem As CacheItem = Nothing
+                If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
             Next
 
             ' Newest expiry first, so when several entries share a key the most recently loaded
