@@ -68,8 +68,9 @@ Namespace Silos.ClientInvoiceGroup
       Try
 
         '++ Remove expired parents
-        For Each P As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(P)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim P As CacheItem = Nothing
+          If CacheItemList.TryTake(P) AndAlso P.ExpiryDateTime > Date.Now Then CacheItemList.Add(P)
         Next
 
         '++ Get cached item
