@@ -63,8 +63,12 @@ Public Class API
             '**********************************************************************************************
             'Expired caches are only removed when [Get] is invoked
             '**********************************************************************************************
-            For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(expiredItem)
+            Dim expiryCheckTime As DateTime = DateTime.Now
+            For pass As Integer = 1 To CacheItemList.Count
+                Dim takenItem As CacheItem = Nothing
+                If CacheItemList.TryTake(takenItem) AndAlso takenItem.ExpiryDateTime > expiryCheckTime Then
+                    CacheItemList.Add(takenItem)
+                End If
             Next
 
             ' Newest expiry first, so when several entries qualify the most recently loaded one is
