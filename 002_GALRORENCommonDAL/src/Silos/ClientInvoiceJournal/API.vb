@@ -29,8 +29,9 @@ Public Class API
 		Dim _errNumber As String = Nothing
 		APSV.LastActivityDateTime = DateTime.Now
 		Try
-			For Each item As CacheItem In CacheItemList.Where(Function(i) i.ExpiryDateTime <= DateTime.Now)
-				CacheItemList.TryTake(item)
+			Dim _taken As CacheItem = Nothing
+			For _n As Integer = 1 To CacheItemList.Count
+				If CacheItemList.TryTake(_taken) AndAlso _taken.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(_taken)
 			Next
 			' Checks the latest expiry first, so the most recently fetched match wins. A truncated
 			' or untruncated item is reused only when ExactMatch accepts its ClientInvoiceID.
