@@ -59,8 +59,9 @@ Namespace Silos.ClientInvoiceLine
 
             Try
                 ' Remove expired cache items
-                For Each item In CacheItemList.Where(Function(expiredItem) expiredItem.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Check whether MasterData already exists in cache
