@@ -44,8 +44,11 @@ Namespace Silos.ClientInvoiceLineType_GridList
 
       Try
         'source data and exists?             
-        For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(expiredItem)
+        Dim takenItem As CacheItem = Nothing
+        For takeIndex As Integer = 1 To CacheItemList.Count
+          If CacheItemList.TryTake(takenItem) AndAlso takenItem.ExpiryDateTime > Date.Now Then
+            CacheItemList.Add(takenItem)
+          End If
         Next
 
         'get and apply - pick the safest first
