@@ -8,7 +8,7 @@ Namespace Silos.ClientInvoiceLineType_IsSelected
 
     Private ReadOnly _appDbCredentials As AppDBCredentials
     ''' <summary>
-    ''' Collects server info messages for an Execute call. It is replaced once the connection opens.
+    ''' Not used by Execute, which collects server info messages in a builder of its own for each call.
     ''' </summary>
     Private _infoMessage As StringBuilder
 
@@ -54,6 +54,8 @@ Namespace Silos.ClientInvoiceLineType_IsSelected
         ' Declared outside the inner Try so that Finally can reach its connection.
         Dim sqlCommand As New SqlClient.SqlCommand
         Dim [start] As Long = DateTime.Now.Ticks
+        Dim infoMessage As New StringBuilder
+        Dim infoHandler As SqlClient.SqlInfoMessageEventHandler = Sub(sender, e) infoMessage.AppendLine(e.Message)
 
         Try
           If connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
@@ -65,10 +67,8 @@ Namespace Silos.ClientInvoiceLineType_IsSelected
           sqlCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21609)
           sqlCommand.CommandText = result.ProcName
           sqlCommand.Parameters.AddRange(Parameters.ToArray)
-          ' The builder is replaced before the handler is attached so that no messages from
-          ' earlier calls are included.
-          _infoMessage = New StringBuilder
-          AddHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
+          ' Each call has its own builder so that no messages from other calls are included.
+          AddHandler sqlCommand.Connection.InfoMessage, infoHandler
           sqlCommand.ExecuteNonQuery()
 
           ' Skipped when running as web. It is reached only after ExecuteNonQuery returns without
@@ -86,11 +86,11 @@ Namespace Silos.ClientInvoiceLineType_IsSelected
 
         Finally
           ' Assigned even on failure, so messages raised before an error are still returned.
-          result.Information = _infoMessage
+          result.Information = infoMessage
           ' Connection stays Nothing when OpenConn fails, because it is assigned only after that.
           If sqlCommand.Connection IsNot Nothing Then
-            ' Detaching stops the connection from holding a reference back to this API.
-            RemoveHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
+            ' Detaching stops the connection from holding a reference to this call's handler.
+            RemoveHandler sqlCommand.Connection.InfoMessage, infoHandler
           End If
 
           ' Runs in Finally, so caches are cleared after failed saves too, before the connection
