@@ -36,8 +36,9 @@ Namespace Silos.ClientInvoiceLine_AssetActivity
             Try
                 ' Expired items are taken out first, so the lookup below never returns one. An
                 ' item whose expiry equals the current time counts as expired.
-                For Each item As CacheItem In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
                 ' Latest expiry comes first, so when several items match, the one that lives
                 ' longest is reused.
