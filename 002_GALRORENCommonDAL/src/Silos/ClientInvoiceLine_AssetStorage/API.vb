@@ -32,8 +32,9 @@ Namespace Silos.ClientInvoiceLine_AssetStorage
             APSV.LastActivityDateTime = Date.Now()
             Try
                 ' Removal happens on every call, so an expired item stays only until the next Get.
-                For Each item As CacheItem In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
                 For Each item As CacheItem In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime)
                     If item.IsMaxRows Then
