@@ -48,6 +48,7 @@ Public Class API
 				Dim cmd = New SqlClient.SqlCommand
 				' Taken before the connection opens, so the reported time includes connecting.
 				Dim queueTicks As Long = DateTime.Now.Ticks
+				_infoMessage = New System.Text.StringBuilder
 
 				Try
 
@@ -70,7 +71,6 @@ Public Class API
 					'# anything PRINTED inside the stored procedure will be caught by this event handler
 					'# Note that PRINT is a debugging tool and only has a max buffer size of 8000 characters per call
 					'# (multiple print statements store content in the same buffer)
-					_infoMessage = New System.Text.StringBuilder
 
 					'# this event is raised when the stored procedure PRINTS a discrete message (message blocks are discrete, not concatenated e.g. PRINT = success, PRINT = failed)
 					AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
