@@ -70,8 +70,11 @@ Optional ClientInvoiceID As Integer? = Nothing) As CacheItem
         Try
 
             ' Remove items which have expired
-            For Each item In CacheItemList.Where(Function(expiredItem) expiredItem.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For pass As Integer = 1 To CacheItemList.Count
+                Dim expiredItem As CacheItem = Nothing
+                If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then
+                    CacheItemList.Add(expiredItem)
+                End If
             Next
 
             ' Have we already loaded an identical call?
