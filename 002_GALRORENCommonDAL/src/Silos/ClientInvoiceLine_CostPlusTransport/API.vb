@@ -34,9 +34,12 @@ Private ReadOnly _appDbCredentials As Framework.AppDBCredentials
 			Try
 
 				'# remove overnight expired results
-				For Each _item As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-					CacheItemList.TryTake(_item)
-				Next
+				If CacheItemList.Any(Function(item) item.ExpiryDateTime <= DateTime.Now) Then
+					For i As Integer = 1 To CacheItemList.Count
+						Dim _item As CacheItem = Nothing
+						If CacheItemList.TryTake(_item) AndAlso _item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(_item)
+					Next
+				End If
 
 				' Newest expiry first, so if duplicates exist the latest one wins.
 				For Each _item As CacheItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)
