@@ -109,8 +109,11 @@ Namespace Silos.ClientInvoiceLine_ExportList
 
         ' Expired entries are removed before matching, so an entry past its expiry time is not
         ' reused.
-        For Each ExpiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Now)
-          CacheItemList.TryTake(ExpiredItem)
+        For Index As Integer = 1 To CacheItemList.Count
+          Dim QueuedItem As CacheItem = Nothing
+          If CacheItemList.TryTake(QueuedItem) AndAlso QueuedItem.ExpiryDateTime > Now Then
+            CacheItemList.Add(QueuedItem)
+          End If
         Next
 
         ' Latest expiry first, so the most recently fetched covering entry wins.
