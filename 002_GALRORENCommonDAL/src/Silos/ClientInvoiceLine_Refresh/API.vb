@@ -69,6 +69,10 @@ Namespace Silos.ClientInvoiceLine_Refresh
 				Dim cmd As New SqlClient.SqlCommand
 				Dim StartTime As Int64 = CDate(DateTime.Now).Ticks
 
+				' A new builder is created for each call, so ProcResult.Information holds only
+				' the server messages from this run.
+				_infoMessage = New System.Text.StringBuilder
+
 				Try
 					If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 						Throw New Exception(conn.ConnectionError)
@@ -80,9 +84,6 @@ Namespace Silos.ClientInvoiceLine_Refresh
 					cmd.CommandText = ProcResult.ProcName
 					cmd.Parameters.AddRange(LinqParameters.ToArray)
 
-					' A new builder is created for each call, so ProcResult.Information holds only
-					' the server messages from this run.
-					_infoMessage = New System.Text.StringBuilder
 					AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 					cmd.ExecuteNonQuery()
