@@ -38,8 +38,10 @@ Namespace Silos.ClientInvoiceLine_Summary
             Try
 
                 'Remove out of date items from cache
-                For Each item In CacheItemList.Where(Function(i As CacheItem) i.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For n As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If Not CacheItemList.TryTake(item) Then Exit For
+                    If item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 Dim matchingItem As CacheItem
