@@ -57,6 +57,8 @@ Public Class API
             'execute proc
             Try
 
+                _infoMessage = New StringBuilder
+
                 If Not db.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     Throw New Exception(db.ConnectionError)
                 End If
@@ -69,7 +71,6 @@ Public Class API
                 sqlCMD.CommandText = procResult.ProcName
                 sqlCMD.Parameters.AddRange(parameters.ToArray)
 
-                _infoMessage = New StringBuilder
                 ' The handler is attached before ExecuteNonQuery so that PRINT output and
                 ' low-severity messages from the procedure are captured.
                 AddHandler sqlCMD.Connection.InfoMessage, AddressOf Proc_InfoMessage
