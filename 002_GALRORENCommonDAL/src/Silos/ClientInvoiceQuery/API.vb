@@ -61,10 +61,10 @@ Namespace Silos.ClientInvoiceQuery
           userName = res.Data.Rows(0).Field(Of String)(DAL.Silos.DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
         End If
 
-        For Each item In CacheItemList.Where(Function(ci As CacheItem)
-                                               Return ci.ExpiryDateTime <= Date.Now
-                                             End Function)
-          CacheItemList.TryTake(item)
+        For takeIndex As Integer = 1 To CacheItemList.Count
+          Dim takenItem As CacheItem = Nothing
+          If Not CacheItemList.TryTake(takenItem) Then Exit For
+          If Not takenItem.ExpiryDateTime <= Date.Now Then CacheItemList.Add(takenItem)
         Next
 
         ' Entries with the latest expiry are checked first, so when an ID is cached more than
