@@ -38,8 +38,11 @@ Public Class API
 
         Try
 
-            For Each item As CacheItem In CacheItemList.Where(Function(ExpiredItem) ExpiredItem.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item)
+            Dim TakenItem As CacheItem = Nothing
+            For TakeIndex As Integer = 1 To CacheItemList.Count
+                If CacheItemList.TryTake(TakenItem) AndAlso TakenItem.ExpiryDateTime > DateTime.Now Then
+                    CacheItemList.Add(TakenItem)
+                End If
             Next
 
             ' The latest expiry is checked first, so the newest matching entry wins if several
