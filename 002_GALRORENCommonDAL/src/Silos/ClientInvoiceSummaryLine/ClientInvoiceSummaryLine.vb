@@ -49,8 +49,11 @@ Namespace Silos.ClientInvoiceSummaryLine
 
 
         'clear out expired caches as they are now useless
-        For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim taken As CacheItem = Nothing
+          If CacheItemList.TryTake(taken) AndAlso taken.ExpiryDateTime > Date.Now Then
+            CacheItemList.Add(taken)
+          End If
         Next
 
         ' Newest expiry first, so the most recently loaded matching entry is chosen.
