@@ -45,8 +45,10 @@ Public Class API
         Try
 
             ''Clear any out of date items
-            For Each existingItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                Me.CacheItemList.TryTake(existingItem)
+            For pass As Integer = 1 To Me.CacheItemList.Count
+                Dim existingItem As ClientInvoiceSummaryLine_FullList.CacheItem = Nothing
+                If Not Me.CacheItemList.TryTake(existingItem) Then Exit For
+                If existingItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(existingItem)
             Next
 
             ''Get most recent version of the object for this key
