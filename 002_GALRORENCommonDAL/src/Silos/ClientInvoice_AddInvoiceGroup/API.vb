@@ -116,6 +116,7 @@ Public Class API
                     ' Expire any related Cache
                     CacheExpiry.ExpireProcessRelatedCache()
                     If conn IsNot Nothing Then conn.CloseConn()
+                    cmd.Dispose()
                 End Try
             End Using
 
