@@ -71,6 +71,8 @@ Public Class API
       ' Nothing if opening failed.
       Dim sqlCmd As New SqlCommand
       Dim executeStartTicks As Long = Date.Now.Ticks
+      'info message - we want to capture any print messages we are sending to SQL
+      _infoMessage = New StringBuilder
 
       Try
 
@@ -87,8 +89,6 @@ Public Class API
         sqlCmd.CommandText = result.ProcName
         sqlCmd.Parameters.AddRange(SQLParameters.ToArray)
 
-        'info message - we want to capture any print messages we are sending to SQL
-        _infoMessage = New StringBuilder
         ' Attached only after the connection is open, and detached in Finally.
         AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
@@ -112,8 +112,7 @@ Public Class API
         result.Finalise(methodName, executeStartTicks, Nothing, ex, Nothing, False)
       Finally
 
-        ' If the connection failed to open, this still holds the previous call's builder, or
-        ' Nothing on the first call.
+        ' If the connection failed to open, this is still empty.
         result.Information = _infoMessage
 
         'set info message
