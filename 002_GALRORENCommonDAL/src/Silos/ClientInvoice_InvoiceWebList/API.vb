@@ -56,8 +56,11 @@ Public Class API
       End If
 
       'Remove expired cache 
-      For Each item As CacheItem In CacheItemList.Where(Function(ci As CacheItem) ci.ExpiryDateTime <= DateTime.Now)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then
+          CacheItemList.Add(item)
+        End If
       Next
 
       'Check for possible match in existing (newest cache first)
