@@ -63,6 +63,9 @@ Namespace Silos.ClientInvoice_Refresh
         '*** TimeTaken: Start Stopwatch
         TimeTaken = Date.Now.Ticks
 
+        'Info Messages
+        _infoMessage = New System.Text.StringBuilder
+
         Try
           'Open Connection
           If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -78,8 +81,6 @@ Namespace Silos.ClientInvoice_Refresh
           cmd.CommandText = Result.ProcName
           cmd.Parameters.AddRange(parameters.ToArray)
 
-          'Info Messages
-          _infoMessage = New System.Text.StringBuilder
           ' Server info messages, such as PRINT output, are collected into _infoMessage and
           ' returned in Result.Information.
           AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
