@@ -80,9 +80,17 @@ Namespace Silos.ClientInvoice_StatementWebList
         End If
 
         'remove any expired cache items
-        For Each tmpItem As CacheItem In (From item As CacheItem In CacheItemList Where item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(tmpItem)
-        Next
+        Dim expiryCheckTime As Date = Date.Now
+        If CacheItemList.Any(Function(item) item.ExpiryDateTime <= expiryCheckTime) Then
+          Dim keepItems As New List(Of CacheItem)
+          Dim takenItem As CacheItem = Nothing
+          While CacheItemList.TryTake(takenItem)
+            If takenItem.ExpiryDateTime > expiryCheckTime Then keepItems.Add(takenItem)
+          End While
+          For Each keepItem As CacheItem In keepItems
+            CacheItemList.Add(keepItem)
+          Next
+        End If
 
         'look for an unexpired cache item
         For Each tmpItem As CacheItem In (From item As CacheItem In CacheItemList Order By item.ExpiryDateTime Descending)
