@@ -75,8 +75,12 @@ Namespace Silos.ClientInvoice_Web
                 'if there is an old version of this data that was stored as part of a wider cacheitem
                 'retrieve during a previous get, then this will need to be flushed as the specific get
                 'definitely needs to go to the DB to refresh itself
-                For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(expiredItem)
+                Dim expiryCheckDateTime = Date.Now
+                For takeCount = 1 To CacheItemList.Count
+                    Dim takenItem As CacheItem = Nothing
+                    If Not CacheItemList.TryTake(takenItem) Then Exit For
+                    If takenItem.ExpiryDateTime <= expiryCheckDateTime Then Continue For
+                    CacheItemList.Add(takenItem)
                 Next
 
                 'now loop round in reverse date expiry order
