@@ -52,8 +52,10 @@ Namespace Silos.ClientPrice
       APSV.LastActivityDateTime = DateTime.Now
 
       Try
-        For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If Not CacheItemList.TryTake(item) Then Exit For
+          If item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
         Next
 
         ' Newest expiry first, so when several entries match the same ID the most recently loaded
