@@ -54,8 +54,9 @@ Public Class API
         'Purge
         APSV.LastActivityDateTime = DateTime.Now
         Try
-            For Each item As CacheItem In (From cached As CacheItem In Me.CacheItemList Where cached.ExpiryDateTime <= Date.Now)
-                Me.CacheItemList.TryTake(item)
+            For purgeIndex As Integer = 1 To Me.CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If Me.CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(item)
             Next
 
             'See if cache contains the specific/exact data
