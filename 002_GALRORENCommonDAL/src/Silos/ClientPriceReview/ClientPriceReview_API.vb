@@ -65,8 +65,15 @@ Public Class API
 		Try
 
 			' The <= comparison counts an entry whose expiry equals now as expired.
-			For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(item)
+			Dim purgeTime As Date = Date.Now
+			Dim keptItems As New List(Of CacheItem)
+			Dim takenItem As CacheItem = Nothing
+			While CacheItemList.TryTake(takenItem)
+				If takenItem.ExpiryDateTime <= purgeTime Then Continue While
+				keptItems.Add(takenItem)
+			End While
+			For Each item In keptItems
+				CacheItemList.Add(item)
 			Next
 
 			'Only bring back the cached item if correct root data set (and maxrows value) has come back
