@@ -72,13 +72,7 @@ Namespace Sections
             _internalReportHelper.SetBorders(section.Style, _borders, New List(Of AbstractBorderType) From {AbstractBorderType.All, AbstractBorderType.Outer}, New List(Of BorderType) From {BorderType.All}, _borderColour)
 
             If (_isHtml) Then
-                ' Null text is skipped, because calling Replace on Nothing would throw.
-                If (Not _textItem.Text Is Nothing) Then
-                    ' CRLF pairs become <br> so that line breaks survive HTML rendering. This
-                    ' rewrites the Text property of the item that was passed in.
-                    _textItem.Text = _textItem.Text.Replace(vbNewLine, "<br>")
-                End If
-
+                ' CreateHTMLTextBox escapes the text and turns its CRLF pairs into <br>.
                 Dim htmlText As Telerik.Reporting.HtmlTextBox = _internalReportHelper.CreateHTMLTextBox(_textItem.Text, contentWidth + linePadding, _textItem.Presentation, Nothing, _leftPadding, Nothing, _height)
                 ' With CanGrow always True, text longer than _height expands the box instead of
                 ' being clipped.
