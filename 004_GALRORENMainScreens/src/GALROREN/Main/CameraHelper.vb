@@ -56,7 +56,7 @@ Public Class CameraHelper
             End If
 
             ' open the camera or video recorder Windows app via URI
-            Dim prcCamera As New Process()
+            Using prcCamera As New Process()
             Dim st As New ProcessStartInfo
 
             st.UseShellExecute = True
@@ -66,6 +66,7 @@ Public Class CameraHelper
 
             prcCamera.StartInfo = st
             prcCamera.Start()
+            End Using
 
             'allow the app some time to start
             System.Threading.Thread.Sleep(5000)

@@ -185,11 +185,12 @@ Public Module MainFormHelpers
       Dim psi As New ProcessStartInfo("explorer.exe", Chr(34) & url & Chr(34)) With {
               .UseShellExecute = True
           }
-      Dim p As New Process With {
+      Using p As New Process With {
               .StartInfo = psi
           }
       ' Shell execution hands the URL to the registered default handler.
       p.Start()
+      End Using
     Catch ex As Exception
       Dim msg As String = $"{"An error occurred while"} opening the URL '{url}'"
       GeneralHelpers.LogError("View Url Error", 11, msg, Nothing, Nothing, ex, Nothing, Nothing, Nothing, url, Nothing, Nothing, Nothing, Nothing)
@@ -208,10 +209,11 @@ Public Module MainFormHelpers
       Dim psi As New ProcessStartInfo("explorer.exe", Chr(34) & filePath & Chr(34)) With {
               .UseShellExecute = True
           }
-      Dim p As New Process With {
+      Using p As New Process With {
               .StartInfo = psi
           }
       p.Start()
+      End Using
     Catch ex As Exception
       Dim msg As String = $"{"An error occurred while"} opening the file '{filePath}'"
       GeneralHelpers.LogError("View File Error", 11, msg, Nothing, Nothing, ex, Nothing, Nothing, Nothing, filePath, Nothing, Nothing, Nothing, Nothing)
@@ -230,10 +232,11 @@ Public Module MainFormHelpers
       Dim psi As New ProcessStartInfo("explorer.exe", Chr(34) & folder & If(folder.EndsWith("\"), "\", "") & Chr(34)) With {
               .UseShellExecute = True
           }
-      Dim p As New Process With {
+      Using p As New Process With {
               .StartInfo = psi
           }
       p.Start()
+      End Using
     Catch ex As Exception
       Dim msg As String = $"{"An error occurred while"} opening the folder '{folder}'"
       GeneralHelpers.LogError("View Folder Error", 11, msg, Nothing, Nothing, ex, Nothing, Nothing, Nothing, folder, Nothing, Nothing, Nothing, Nothing)
