@@ -20,11 +20,13 @@ Public Class ReportingTests
         Implements IReport
 
         Private ReadOnly _data As DataTable
+        Private ReadOnly _borders As AbstractBorderType
 
         Public ReadOnly Property DocumentFileName As String = "Stock  List/Report" Implements IReport.DocumentFileName
 
-        Public Sub New(data As DataTable)
+        Public Sub New(data As DataTable, Optional borders As AbstractBorderType = AbstractBorderType.All)
             _data = data
+            _borders = borders
         End Sub
 
         Public Function GenerateReport() As RalnoRoReport Implements IReport.GenerateReport
@@ -32,7 +34,7 @@ Public Class ReportingTests
             report.AddHeaderSection(New HeaderProperties With {.TitleText = "Stock List", .TitleFontSize = 13, .SubTitleText = "Main warehouse", .SubTitleFontSize = 10})
             report.AddFooterSection(New FooterProperties With {.RunDateTime = New DateTime(2024, 3, 5, 14, 30, 0)})
             report.AddTextSection("Items held at the close of business", isBold:=True)
-            Dim grid As New GridSection(report.PageType, _data, AbstractBorderType.All, fontSize:=8)
+            Dim grid As New GridSection(report.PageType, _data, _borders, fontSize:=8)
             grid.AddColumn("ITEMNAME", ColumnType.TextColumn, caption:="Item", width:=300)
             grid.AddColumn("QUANTITY", ColumnType.TextColumn, ColumnSummaryType.Sum, caption:="Quantity", format:="{0:n0}")
             report.AddSection(grid)
@@ -61,6 +63,43 @@ Public Class ReportingTests
             Next
         End Using
         Return pages
+    End Function
+
+    ''' <summary>Each text shown on the first page with the distance of its baseline from the page top, in points.</summary>
+    Private Shared Function PdfTextTops(pdf As Byte()) As Dictionary(Of String, Double)
+        Dim tops As New Dictionary(Of String, Double)
+        Using document = PdfReader.Open(New IO.MemoryStream(pdf), PdfDocumentOpenMode.Import)
+            Dim page = document.Pages(0)
+            Dim y As Double = 0
+            For Each op In ContentReader.ReadContent(page).OfType(Of COperator)()
+                Select Case op.OpCode.Name
+                    Case "BT" : y = 0
+                    Case "Td" : y += If(TypeOf op.Operands(1) Is CReal, CType(op.Operands(1), CReal).Value, CType(op.Operands(1), CInteger).Value)
+                    Case "Tj" : tops(CType(op.Operands(0), CString).Value) = page.Height.Point - y
+                End Select
+            Next
+        End Using
+        Return tops
+    End Function
+
+    ''' <summary>Top (from the page top) and height, in points, of each rectangle drawn on the first page.</summary>
+    Private Shared Function PdfRectangleTops(pdf As Byte()) As List(Of KeyValuePair(Of Double, Double))
+        Dim rectangles As New List(Of KeyValuePair(Of Double, Double))
+        Using document = PdfReader.Open(New IO.MemoryStream(pdf), PdfDocumentOpenMode.Import)
+            Dim page = document.Pages(0)
+            For Each op In ContentReader.ReadContent(page).OfType(Of COperator)().Where(Function(o) o.OpCode.Name = "re")
+                Dim n = op.Operands.Select(Function(o) If(TypeOf o Is CReal, CType(o, CReal).Value, CType(o, CInteger).Value)).ToList()
+                rectangles.Add(New KeyValuePair(Of Double, Double)(page.Height.Point - n(1) - n(3), n(3)))
+            Next
+        End Using
+        Return rectangles
+    End Function
+
+    ''' <summary>How many straight lines (border sides) the first page draws.</summary>
+    Private Shared Function PdfLineCount(pdf As Byte()) As Integer
+        Using document = PdfReader.Open(New IO.MemoryStream(pdf), PdfDocumentOpenMode.Import)
+            Return ContentReader.ReadContent(document.Pages(0)).OfType(Of COperator)().Count(Function(op) op.OpCode.Name = "l")
+        End Using
     End Function
 
     Private Shared Sub CollectStrings(sequence As CSequence, texts As List(Of String))
@@ -135,6 +174,75 @@ Public Class ReportingTests
         Finally
             IO.Directory.Delete(folder, True)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub Totals_show_under_a_grid_without_borders()
+        Dim data = StockTable({"Gas meter G4", 1200}, {"Water meter W1", 5})
+
+        Dim text = String.Join(vbLf, PdfPageTexts(New ReportHelper(New StockListReport(data, AbstractBorderType.None)).RenderAsPDF()))
+
+        Assert.Contains("Total:", text)
+        Assert.Contains(1205.ToString("n0"), text)
+    End Sub
+
+    <Fact>
+    Public Sub Outer_and_horizontal_text_section_is_drawn_with_its_outline()
+        Dim pdf = New ReportHelper(New ReportsTests.BuiltReport(
+            Function()
+                Dim report = New RalnoRoReport(PageTypes.A4_Portrait)
+                report.AddTextSection("Boxed note", borders:=AbstractBorderType.OuterAndHorizontal)
+                Return report
+            End Function)).RenderAsPDF()
+
+        Assert.Equal(4, PdfLineCount(pdf))
+    End Sub
+
+    <Fact>
+    Public Sub Subtitle_line_break_starts_a_new_line()
+        Dim pdf = New ReportHelper(New ReportsTests.BuiltReport(
+            Function()
+                Dim report = New RalnoRoReport(PageTypes.A4_Portrait)
+                report.AddHeaderSection(New HeaderProperties With {.TitleText = "Stock List", .SubTitleText = "Main warehouse" & vbCrLf & "Bay 4"})
+                Return report
+            End Function)).RenderAsPDF()
+
+        Dim tops = PdfTextTops(pdf)
+        Assert.True(tops.ContainsKey("Bay 4"), String.Join(" | ", tops.Keys))
+        Assert.True(tops("Bay 4") > tops("Main warehouse"))
+    End Sub
+
+    <Fact>
+    Public Sub Header_with_side_texts_draws_its_separator_below_the_subtitle()
+        Dim pdf = New ReportHelper(New ReportsTests.BuiltReport(
+            Function()
+                Dim report = New RalnoRoReport(PageTypes.A4_Portrait)
+                report.AddHeaderSection(New HeaderProperties With {.TitleText = "Stock List", .SubTitleText = "Main warehouse",
+                                        .LeftText = "1 High Street", .LeftColumnWidth = 250, .RightText = "01234 567890"})
+                Return report
+            End Function)).RenderAsPDF()
+
+        ' The separator is the 3 px (2.25 pt) high bar across the header.
+        Dim separatorTop = PdfRectangleTops(pdf).Single(Function(r) Math.Abs(r.Value - 2.25) < 0.01).Key
+        Assert.True(separatorTop > PdfTextTops(pdf)("Main warehouse"))
+    End Sub
+
+    <Fact>
+    Public Sub Wrapped_flow_text_keeps_its_second_line_above_the_next_row()
+        Dim pdf = New ReportHelper(New ReportsTests.BuiltReport(
+            Function()
+                Dim report = New RalnoRoReport(PageTypes.A4_Portrait)
+                Dim flow As New FlowTextSection(report.PageType)
+                flow.AddItem("Delivered to the north loading bay", width:=120)
+                flow.AddItem("")
+                flow.AddItem("Next row")
+                report.AddSection(flow)
+                Return report
+            End Function)).RenderAsPDF()
+
+        Dim tops = PdfTextTops(pdf)
+        Dim lowestWrapped = tops.Where(Function(t) "Delivered to the north loading bay".Contains(t.Key)).Max(Function(t) t.Value)
+        Assert.True(tops("Next row") - lowestWrapped >= 8, String.Join(" | ", tops.Select(Function(t) $"{t.Key}@{t.Value}")))
     End Sub
 
 End Class

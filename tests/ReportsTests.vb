@@ -15,7 +15,7 @@ Imports Xunit
 Public Class ReportsTests
 
     ''' <summary>A report built by a function, as 002's report classes build theirs.</summary>
-    Private Class BuiltReport
+    Friend Class BuiltReport
         Implements IReport
 
         Private ReadOnly _build As Func(Of RalnoRoReport)
