@@ -321,7 +321,7 @@ Public Class SecurityHelper
         Dim masterDB As New AppDBService()
         masterDB.OpenConn(appDbService.DBConnection.AppDbCredentials.Server, "master", appDbService.DBConnection.AppDbCredentials.UserName, appDbService.DBConnection.AppDbCredentials.Password)
 
-        Dim loginCacheItem As CacheItem = masterDB.ExecuteSqlSelect($"SELECT Name As LoginName FROM sys.sql_logins WHERE is_policy_checked = 1" & $" AND name COLLATE DATABASE_DEFAULT LIKE ('{appDbService.APPNAMESPACE.ToLower}_%')")
+        Dim loginCacheItem As CacheItem = masterDB.ExecuteSqlSelect($"SELECT Name As LoginName FROM sys.sql_logins WHERE is_policy_checked = 1" & $" AND name COLLATE DATABASE_DEFAULT LIKE ('{QuoteSqlText(appDbService.APPNAMESPACE.ToLower).Replace("\", "\\").Replace("[", "\[").Replace("_", "\_").Replace("%", "\%")}\_%') ESCAPE '\'")
         If Not loginCacheItem.Success Then
             masterDB.CloseConn()
             Return New GALROREN.Common.Structures.JobHelperResult(loginCacheItem.ExtendedErrorMessage)
