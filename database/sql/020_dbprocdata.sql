@@ -1,6 +1,6 @@
 -- DBProcData: one row per stored procedure the code names (002 Constants/Enums.vb, Enum DBProcData:
 -- each member is a procedure name and its ProcID). QueryTimeout, CacheExpiryMins and MaxRows stay NULL,
--- so AppDBService uses its defaults (30 s, 900 min, no row limit) until a row sets its own (two do, below).
+-- so AppDBService uses its defaults (30 s, 900 min, no row limit) until a row sets its own (some do, below).
 INSERT INTO dbo.DBProcData (ProcID, ProcName) VALUES
     (16046, 'usp_Admin_ProcessDatabaseBackup'),
     (16047, 'usp_Admin_ProcessRefreshIndexes'),
@@ -928,3 +928,9 @@ UPDATE dbo.DBProcData SET CacheExpiryMins = 0 WHERE ProcID = 19101;
 -- The statements list's rows are made and changed by the scheduler's jobs (Generate General Statement(s), the e-mailer,
 -- Refresh Client Invoice), not by the program that lists them: usp_GetClientInvoice_List is not kept in its cache either.
 UPDATE dbo.DBProcData SET CacheExpiryMins = 0 WHERE ProcID = 21697;
+-- Lists whose screens queue a scheduler job that writes what they show: the report files (Generate Report Files, job
+-- 178), the stock cages' mixed flags (Refresh Data), the foreign asset pending and confirmed summaries and the repat
+-- summary (their e-mailers mark lines sent); the event and error logs, whose rows every scheduler run writes; and the
+-- lists whose rows only a 5-minute job makes: Stock Analysis (job 707), Asset Codes & Failures and its export (job
+-- 547), Operative Processing (job 554). Kept 900 minutes, they would not show the job's work that day.
+UPDATE dbo.DBProcData SET CacheExpiryMins = 0 WHERE ProcID IN (16095, 16098, 18048, 18400, 18860, 19923, 19924, 20312, 20314, 20383, 21524);
