@@ -42,6 +42,39 @@ Public Class DALTests
     Dim third = dal.Config.Get(Nothing)
     Assert.True(third.Success, third.ExtendedErrorMessage)
     Assert.NotEqual(first.CacheItemID, third.CacheItemID)
+
+    ' DBProcData's CacheExpiryMins counts minutes: a list kept 1 minute is still served 2 seconds later.
+    RunSql(_db, "UPDATE dbo.DBProcData SET CacheExpiryMins = 1 WHERE ProcID = 16085")
+    Try
+      Dim minuteDal = _db.NewDataLayer()
+      Assert.True(minuteDal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), minuteDal.DBConnection.ConnectionError)
+      Dim kept = minuteDal.Config.Get(Nothing)
+      Threading.Thread.Sleep(2000)
+      Assert.Equal(kept.CacheItemID, minuteDal.Config.Get(Nothing).CacheItemID)
+    Finally
+      RunSql(_db, "UPDATE dbo.DBProcData SET CacheExpiryMins = NULL WHERE ProcID = 16085")
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' Client Portal Reports queues job 178, whose scheduler run links each report's file: the list shows the file on its
+  ''' next Filter, without a Refresh Cache.
+  ''' </summary>
+  <Fact>
+  Public Sub AReportFileTheSchedulersJobLinksShowsOnTheNextFilter()
+    Dim dal = _db.NewDataLayer()
+    Assert.True(dal.OpenConn($"127.0.0.1,{_db.Port}", DatabaseFixture.Database, DatabaseFixture.UserName, DatabaseFixture.Password), dal.DBConnection.ConnectionError)
+    Dim client = NewClient(_db, "Portal")
+    Dim id = CInt(RunSql(_db, "INSERT INTO dbo.ReportFile (ClientID, ReportTypeID, IsMonth, IsWeek, IsActive, FromDate, ToDate, DateRangeText) VALUES (@p0, 1, true, false, true, date '2026-01-01', date '2026-01-31', 'January 2026') RETURNING ReportFileID", client))
+    Dim status = Function() dal.ReportFile.Get(client, Nothing, True, False, True, New Date(2026, 1, 1), New Date(2026, 12, 31)).Data.Rows(0).Field(Of String)("ReportStatusName")
+    Assert.Equal("Pending", status())
+
+    ' The scheduler's run, in its own process: the report's file is made and linked.
+    Dim fileRef = CInt(RunSql(_db, "INSERT INTO dbo.FileRef (FileName, FileExtension) VALUES ('Portal', '.csv') RETURNING FileRefID"))
+    RunSql(_db, "UPDATE dbo.ReportFile SET FileRefID = @p0 WHERE ReportFileID = @p1", fileRef, id)
+
+    Threading.Thread.Sleep(1)
+    Assert.Equal("Created", status())
   End Sub
 
   ''' <summary>A wrong password does not throw: OpenConn answers False and keeps the reason.</summary>
