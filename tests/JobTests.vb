@@ -71,4 +71,15 @@ Public Class JobTests
     Assert.Equal(0L, RunSql(_db, "SELECT count(*) FROM dbo.AssetServiceItem WHERE SalesOrderLineID = @p0 AND IsLast", line))
   End Sub
 
+  ''' <summary>ClientInvoice_CalcTotals (job 588) run with "@name = value" parameter text that names only the invoice: the others are missing, not an error.</summary>
+  <Fact>
+  Public Sub ClientInvoiceCalcTotalsTakesAtSignParameterText()
+    OpenDal(_db)
+    Dim invoice = RunSql(_db, "INSERT INTO dbo.ClientInvoice (ClientID) VALUES (@p0) RETURNING ClientInvoiceID", NewClient(_db, "Calc totals"))
+    RunSql(_db, "INSERT INTO dbo.ClientInvoiceDebitLine (ClientInvoiceID, ItemPrice, ItemQty) VALUES (@p0, 2.5, 4)", invoice)
+    Dim result = JobManager.Execute(Nothing, DBScheduleJobDef.ExecProcClientInvoiceCalcTotals, Nothing, Nothing, Nothing, Nothing, Nothing, $"@ClientInvoiceID = {invoice}", Nothing)
+    Assert.True(result.Result = EventStatus.Success, result.JobErrorMessage)
+    Assert.Equal(10D, CDec(RunSql(_db, "SELECT LinePriceExcVAT FROM dbo.ClientInvoiceDebitLine WHERE ClientInvoiceID = @p0", invoice)))
+  End Sub
+
 End Class
