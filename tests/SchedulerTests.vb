@@ -217,7 +217,8 @@ Public Class SchedulerTests
 
   ''' <summary>
   ''' AssetCheckInFileImport (250): the conveyor's photo folder on the SFTP server (RemoteServer 11) goes into blob
-  ''' storage as the check-in's files and the folder is removed; a folder no check-in knows is removed too.
+  ''' storage as the check-in's files and the folder is removed; a folder no check-in knows is removed too; a check-in
+  ''' whose line has no consignment client imports its files with no client.
   ''' </summary>
   <Fact>
   Public Sub AssetCheckInFileImportMovesTheConveyorPhotosIntoBlobStorage()
@@ -227,8 +228,10 @@ Public Class SchedulerTests
     Dim line = CInt(Scalar("INSERT INTO dbo.SalesOrderLine (AssetSerialNo, ConsignmentClientID) VALUES (@p0, @p1) RETURNING SalesOrderLineID", "CV" & suffix, clientID))
     Dim checkIn = CInt(Scalar("INSERT INTO dbo.AssetCheckIn (UniqueIdentifier, ConsignmentClientID, SalesOrderLineID, IsComplete) VALUES (@p0, @p1, @p2, false) RETURNING AssetCheckInID",
                               "ci-" & suffix, clientID, line))
+    Dim noClient = CInt(Scalar("INSERT INTO dbo.AssetCheckIn (UniqueIdentifier, SalesOrderLineID, IsComplete) VALUES (@p0, @p1, false) RETURNING AssetCheckInID",
+                               "nc-" & suffix, CInt(Scalar("INSERT INTO dbo.SalesOrderLine (AssetSerialNo) VALUES (@p0) RETURNING SalesOrderLineID", "NC" & suffix))))
     Dim sftp As New GALROREN.Common.Helpers.SFTPHelper.SFTPHelper(RemoteServer.ConveyorSFTP)
-    For Each name In {$"ci-{suffix}/front.jpg", $"ci-{suffix}/back.jpg", $"unknown-{suffix}/side.jpg"}
+    For Each name In {$"ci-{suffix}/front.jpg", $"ci-{suffix}/back.jpg", $"unknown-{suffix}/side.jpg", $"nc-{suffix}/top.jpg"}
       Dim local = Path.Combine(Path.GetTempPath(), suffix & "-" & Path.GetFileName(name))
       File.WriteAllText(local, "photo " & name)
       Dim upload = sftp.UploadFile(local, name, True)
@@ -248,6 +251,7 @@ Public Class SchedulerTests
     Dim fileRefID = CInt(Scalar("SELECT min(FileRefID) FROM dbo.AssetCheckInFile WHERE AssetCheckInID = @p0", checkIn))
     Assert.Contains(fileRefID.ToString(), blobs)
     Assert.Equal(fileRefID, CInt(Scalar("SELECT FileRefID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", line)))
+    Assert.Contains(CInt(Scalar("SELECT min(FileRefID) FROM dbo.AssetCheckInFile WHERE AssetCheckInID = @p0", noClient)).ToString(), blobs)
   End Sub
 
   ''' <summary>
