@@ -81,14 +81,15 @@ Public Class ReportScreensTests
   ''' <summary>Consignment Summary report (the order's Disposal Service Summary): its lists count the order's checked-in lines
   ''' of the service asked per asset type (expected, additional, destruction approved; the triage list the triage line only;
   ''' the repatriated list the repatriation lines dispatched),
-  ''' the order says more than one asset type came for disposal, and the report's sheet shows the counts.</summary>
+  ''' the order says more than one asset type came for disposal, and the report's sheet shows the counts; the
+  ''' Repatriation Service Summary's received-assets total caption is the sum of the counts it shows.</summary>
   <Fact>
   Public Sub ConsignmentSummaryCountsTheOrdersLinesOfTheServicePerAssetType()
     Dim order = NewOrder(_db, "Summary client " & Guid.NewGuid().ToString("N").Substring(0, 6))
     Dim contract = Function(serviceType As Integer) CInt(Scalar(_db, "INSERT INTO dbo.ServiceContract (ClientID, AssetTypeID, ServiceTypeID, ServiceContractName, IsActive, IsConfirmed) VALUES (@p0, 1, @p1, 'Summary', true, true) RETURNING ServiceContractID", order.ClientID, serviceType))
     Dim disposal = contract(1), repatriation = contract(2), triage = contract(3)
     Dim expected = CInt(Scalar(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, ConsignmentClientID) VALUES (@p0, 'SUM-E', @p1) RETURNING SalesOrderLineID", order.SalesOrderID, order.ClientID))
-    For Each line In {("SUM-E", 1, disposal, expected), ("SUM-A", 1, disposal, 0), ("SUM-R", 2, disposal, 0), ("SUM-T", 1, triage, 0), ("SUM-P", 1, repatriation, 0), ("SUM-Q", 1, repatriation, 0)}
+    For Each line In {("SUM-E", 1, disposal, expected), ("SUM-A", 1, disposal, 0), ("SUM-R", 2, disposal, 0), ("SUM-T", 1, triage, 0), ("SUM-P", 1, repatriation, 0), ("SUM-Q", 1, repatriation, 0), ("SUM-S", 2, repatriation, 0)}
       Dim r = _dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.SalesOrderID, AssetSerialNo:=line.Item1, AssetTypeID:=line.Item2, ServiceContractID:=line.Item3, SalesOrderLineID:=If(line.Item4 = 0, CType(Nothing, Integer?), line.Item4))
       Assert.True(r.Success, r.ErrorMessage)
     Next
@@ -111,6 +112,14 @@ Public Class ReportScreensTests
       Dim cells = package.Workbook.Worksheets(1).Cells.Select(Function(c) c.Text).ToList()
       Assert.Contains("Gas Regulator", cells)
       Assert.Contains("2", cells) ' the additional assets' total caption
+    End Using
+    xlsx = New RalnoRo.Reporting.Helpers.ReportHelper(New GALROREN.Common.Reports.SalesOrder_Summary.Custom.Report(order.SalesOrderID, isRepatriation:=True)).RenderAsXLSX()
+    Using package As New OfficeOpenXml.ExcelPackage(New MemoryStream(xlsx))
+      Dim sheet = package.Workbook.Worksheets(1)
+      Dim caption = sheet.Cells.Last(Function(c) c.Text = "Assets Received").Start.Row
+      Dim total = sheet.Cells.First(Function(c) c.Start.Row > caption AndAlso c.Text = "Total:").Start.Row
+      Dim count = Function(row As Integer) CInt(sheet.Cells.Single(Function(c) c.Start.Row = row AndAlso c.Start.Column > 1).Text)
+      Assert.Equal(Enumerable.Range(caption + 1, total - caption - 1).Sum(count), count(caption)) ' the received assets' total caption
     End Using
   End Sub
 
