@@ -193,11 +193,9 @@ Public Class API
             End If
 
             ' expire cache
-            For Each item In CacheItemList.Where(
-                Function(expiredItem)
-                    Return expiredItem.ExpiryDateTime <= Date.Now
-                End Function)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
             'get cache
             For Each item In From i In CacheItemList Order By i.ExpiryDateTime Descending
