@@ -49,8 +49,9 @@ Namespace Silos.Address
 
 			Try
 				' Expiry / Max Rows
-				For Each item In CacheItemList.Where(Function(ByVal i As CacheItem) i.ExpiryDateTime <= Date.Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 				Next
 
 				' Get Cache Match

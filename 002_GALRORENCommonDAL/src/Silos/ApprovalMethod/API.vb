@@ -49,10 +49,11 @@ Public Class API
 
         Try
             'remove expired cache
-            For Each _item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
+            For i As Integer = 1 To CacheItemList.Count
                 ' Expired entries are dropped before the search below so they can never be handed
                 ' out.
-                CacheItemList.TryTake(_item)
+                Dim _item As CacheItem = Nothing
+                If CacheItemList.TryTake(_item) AndAlso _item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(_item)
             Next
 
             'get latest cache that is valid

@@ -49,8 +49,9 @@ Namespace Silos.Asset
       Try
 
         ' Remove all cache items which are expired
-        For Each item As CacheItem In From cacheEntry As CacheItem In CacheItemList Where cacheEntry.ExpiryDateTime <= Date.Now
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
         Next
 
         ' Get the cache item for these parameters if it exists

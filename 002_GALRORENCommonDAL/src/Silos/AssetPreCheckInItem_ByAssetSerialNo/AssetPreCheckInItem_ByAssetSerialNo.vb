@@ -50,8 +50,9 @@ Namespace Silos.AssetPreCheckInItem_ByAssetSerialNo
       Try
         ' Do cache checking
         '1) Remove expired items
-        For Each expiredItem As CacheItem In (CacheItemList.Where(Function(cached) cached.ExpiryDateTime <= DateTime.Now))
-          CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
         Next
 
         '2) Check for existing item in cache

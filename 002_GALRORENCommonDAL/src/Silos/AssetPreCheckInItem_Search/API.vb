@@ -69,8 +69,9 @@ Namespace Silos.AssetPreCheckInItem_Search
 
                 ' Expired entries are removed before the lookup, so an out-of-date result is not
                 ' handed back.
-                For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(expiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expiredItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
                 Next
 
                 ' Latest expiry first, so when several entries match, the newest one is used.

@@ -51,8 +51,9 @@ Public Class API
     Try
 
       ' An entry whose ExpiryDateTime equals the current time already counts as expired.
-      For Each CacheItem As CacheItem In (From ci As CacheItem In Me.CacheItemList Where ci.ExpiryDateTime <= Date.Now)
-        Me.CacheItemList.TryTake(CacheItem)
+      For i As Integer = 1 To Me.CacheItemList.Count
+        Dim CacheItem As CacheItem = Nothing
+        If Me.CacheItemList.TryTake(CacheItem) AndAlso CacheItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(CacheItem)
       Next
 
       ' The newest entry wins. A truncated result is reused like a full one, since both branches

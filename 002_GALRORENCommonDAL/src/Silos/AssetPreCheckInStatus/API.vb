@@ -48,8 +48,9 @@ Public Class API
 
     Try
 
-      For Each CacheItem As CacheItem In (From ci As CacheItem In Me.CacheItemList Where ci.ExpiryDateTime <= Date.Now)
-        Me.CacheItemList.TryTake(CacheItem)
+      For i As Integer = 1 To Me.CacheItemList.Count
+        Dim CacheItem As CacheItem = Nothing
+        If Me.CacheItemList.TryTake(CacheItem) AndAlso CacheItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(CacheItem)
       Next
 
       ' The entry with the latest expiry is used as is.

@@ -44,8 +44,9 @@ Namespace Silos.AssetPreCheckIn_List
 
             Try
                 'Remove expired items first
-                For Each item In (From item2 In CacheItemList Where item2.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'Check for existing item in cache

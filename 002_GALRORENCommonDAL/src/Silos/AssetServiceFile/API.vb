@@ -48,8 +48,9 @@ Namespace Silos.AssetServiceFile
       Try
 
         ' Expired entries are removed before the lookup, so a stale item is not returned.
-        For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
         Next
         ' Latest expiry first, so the most recent load wins when several entries match.
         For Each item In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime)

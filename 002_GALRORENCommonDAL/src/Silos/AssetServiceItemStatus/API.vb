@@ -40,8 +40,9 @@ Namespace Silos.AssetServiceItemStatus
             APSV.LastActivityDateTime = DateTime.Now
             Try
                 '*** Expire old DB results***
-                For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 '*** Retrieve valid cache item ***

@@ -51,8 +51,9 @@ Namespace Silos.AssetStatus
 
 			Try
 
-				For Each resultInCache In (From item In CacheItemList Where item.ExpiryDateTime <= DateTime.Now)
-					CacheItemList.TryTake(resultInCache)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim resultInCache As CacheItem = Nothing
+					If CacheItemList.TryTake(resultInCache) AndAlso resultInCache.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(resultInCache)
 				Next
 				For Each cachedResult In (From item In CacheItemList Order By item.ExpiryDateTime Descending)
 					If cachedResult.IsMaxRows Then

@@ -72,8 +72,9 @@ Namespace Silos.AssetStorage_ReportList
 
         'Clear down any expired items..
 
-        For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
         Next
 
         'Find Master Cache item..

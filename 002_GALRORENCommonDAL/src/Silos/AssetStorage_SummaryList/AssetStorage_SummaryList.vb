@@ -46,8 +46,9 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
         Try
             'Remove expired items
-            For Each c In CacheItemList.Where(Function(it) it.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(c)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim c As CacheItem = Nothing
+                If CacheItemList.TryTake(c) AndAlso c.ExpiryDateTime > Date.Now Then CacheItemList.Add(c)
             Next
             'Look for a candidate to use from the cache
             For Each c In CacheItemList.OrderByDescending(Function(it) CType(it, CacheItem).ExpiryDateTime)

@@ -40,9 +40,9 @@ Public Class API
 
     Try
       'Expire Old Items
-      For Each item As CacheItem In CacheItemList.Where(Function(ByVal i As CacheItem) _
-            i.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
       Next
 
       'Return Existing Item

@@ -45,9 +45,9 @@ Public Class API
         ' never shown.
         Try
             'remove expired items
-            For Each item As CacheItem In (From ci As CacheItem In Me.CacheItemList Where ci.ExpiryDateTime <= Date.Now)
-                Dim removeItem As CacheItem = item
-                Me.CacheItemList.TryTake(removeItem)
+            For i As Integer = 1 To Me.CacheItemList.Count
+                Dim removeItem As CacheItem = Nothing
+                If Me.CacheItemList.TryTake(removeItem) AndAlso removeItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(removeItem)
             Next
 
             'get latest cache item

@@ -45,8 +45,9 @@ Public Class API
 
         Try
             ' Get the data
-            For Each item In (From ci In CacheItemList Where ci.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
             For Each item In (From ci In CacheItemList Order By ci.ExpiryDateTime Descending)
                 If item.IsMaxRows = True Then

@@ -69,8 +69,9 @@ Public Class API
 		GALROREN.Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 		Try
 			'ensure cache is cleared
-			For Each item In (From cached In CacheItemList Where cached.ExpiryDateTime <= DateTime.Now)
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
 			Next
 
 			'get cached item with the latest expiry date that matches requested params exactly

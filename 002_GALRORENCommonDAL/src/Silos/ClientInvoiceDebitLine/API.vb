@@ -37,7 +37,10 @@ Public Class API
 	
 		APSV.LastActivityDateTime = DateTime.Now
 		Try
-			For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now) : Dim CacheItem1 As CacheItem : CacheItemList.TryTake(CacheItem1) : Next
+			For i As Integer = 1 To CacheItemList.Count
+				Dim CacheItem1 As CacheItem = Nothing
+				If CacheItemList.TryTake(CacheItem1) AndAlso CacheItem1.ExpiryDateTime > Date.Now Then CacheItemList.Add(CacheItem1)
+			Next
 
         	' The freshest matching item is checked first. Both branches need the same
         	' ClientInvoiceDebitLineID, and a max-rows item is reused without refetching.

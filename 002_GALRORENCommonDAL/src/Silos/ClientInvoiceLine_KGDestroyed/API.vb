@@ -63,8 +63,9 @@ Namespace Silos.ClientInvoiceLine_KGDestroyed
             Try
 
                 'Remove any EXPIRED cacheitems.
-                For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(expiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expiredItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
                 Next
 
                 ' Newest expiry first, so if one ID is cached twice, the most recent fetch is

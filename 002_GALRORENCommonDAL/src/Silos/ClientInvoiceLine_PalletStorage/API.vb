@@ -52,8 +52,9 @@ Public Class API
 		Try
 
 			'Remove expired items from the cache
-			For Each item As CacheItem In Me.CacheItemList.Where(Function(cacheEntry) cacheEntry.ExpiryDateTime <= Date.Now)
-				Me.CacheItemList.TryTake(item)
+			For i As Integer = 1 To Me.CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If Me.CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(item)
 			Next
 
 			'Get the most recent cache item that has not expired

@@ -44,8 +44,9 @@ Public Class API
         Try
 
             'purge expired items
-            For Each item In (From i In CacheItemList Where i.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
 
             'check for existing item

@@ -57,8 +57,9 @@ Namespace Silos.ClientInvoiceQuery_List
 
         ' Expired entries are removed before the lookup, so an entry past its expiry time is not
         ' matched below.
-        For Each expiredItem In CacheItemList.Where(Function(entry) entry.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
         Next
         ' Latest expiry first, so when several entries share a ClientInvoiceID the most recent
         ' wins; a truncated entry is reused only on an exact ClientInvoiceID match.

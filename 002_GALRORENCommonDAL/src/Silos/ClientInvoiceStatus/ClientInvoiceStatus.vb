@@ -69,8 +69,9 @@ Namespace Silos.ClientInvoiceStatus
         End If
 
         'clear out expired caches as they are now useless
-        For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
         Next
 
         ' Newest expiry first, so the most recently loaded matching entry is chosen.

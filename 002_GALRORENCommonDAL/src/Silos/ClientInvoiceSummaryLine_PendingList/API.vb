@@ -45,8 +45,9 @@ Public Class API
         Try
 
             ''Clear any out of date items
-            For Each existingItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                Me.CacheItemList.TryTake(existingItem)
+            For i As Integer = 1 To Me.CacheItemList.Count
+                Dim existingItem As ClientInvoiceSummaryLine_PendingList.CacheItem = Nothing
+                If Me.CacheItemList.TryTake(existingItem) AndAlso existingItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(existingItem)
             Next
 
             ''Get most recent version of the object for this key

@@ -44,8 +44,8 @@ Namespace Silos.ClientInvoice_Search
 
         'Clear the expired items
         Dim rmvItem As CacheItem
-        For Each rmvItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(rmvItem)
+        For i As Integer = 1 To CacheItemList.Count
+          If CacheItemList.TryTake(rmvItem) AndAlso rmvItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(rmvItem)
         Next
 
         Dim cacheItem As CacheItem

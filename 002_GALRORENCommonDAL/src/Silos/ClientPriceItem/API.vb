@@ -37,8 +37,9 @@ Namespace Silos.ClientPriceItem
             Try
 
                 'Do some cache expiry
-                For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 'Try to find a result in cache

@@ -34,8 +34,9 @@ Namespace Silos.ClientPriceReviewStatus
       Try
 
         ' Expired entries go first so the lookup below only sees live ones.
-        For Each item As CacheItem In CacheItemList.Where(Function(i As CacheItem) i.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
         Next
 
         ' Takes the entry that expires last; with an empty cache, ci stays the new unloaded item.

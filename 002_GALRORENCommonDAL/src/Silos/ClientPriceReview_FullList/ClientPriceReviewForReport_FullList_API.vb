@@ -58,8 +58,9 @@ Public Class API
 		Try
 
 			' The <= comparison counts an entry whose expiry equals now as expired.
-			For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 			Next
 
 			'Only bring back the cached item if correct root data set (and maxrows value) has come back

@@ -81,8 +81,9 @@ Public Class API
 
             '-----cache guts start here---------------------------------
             'clean expired items from the cacheitem collection
-            For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             Dim Master As CacheItem = localCacheItem

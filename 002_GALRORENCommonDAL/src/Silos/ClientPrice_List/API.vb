@@ -60,8 +60,9 @@ Namespace Silos.ClientPrice_List
 
 				'=== Remove all expired items ========================================================
 
-				For Each item In (From cached In CacheItemList Where cached.ExpiryDateTime <= DateTime.Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
 				Next
 
 				'=== Seek most recently added merge compatible item in cache ==========================

@@ -45,9 +45,10 @@ Public Class API
 
         Try
             'expire any cached items no longer in cache
-            For Each item In CacheItemList.Where(Function(cItem) cItem.ExpiryDateTime <= DateTime.Now)
+            For i As Integer = 1 To CacheItemList.Count
                 'Item migth have already been added to another threads CacheItemList
-                CacheItemList.TryTake(item)
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
 
             'find a match

@@ -49,9 +49,10 @@ Public Class API
 
 		Try
 			' Expired items are removed first so that they cannot be matched below.
-			For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
+			For i As Integer = 1 To CacheItemList.Count
 				' Out with the old
-				CacheItemList.TryTake(item)
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 			Next
 			' Newest expiry first, so the most recently fetched match is the one reused.
 			For Each item In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime)

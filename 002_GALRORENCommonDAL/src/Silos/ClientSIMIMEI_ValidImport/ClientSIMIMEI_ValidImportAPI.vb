@@ -47,10 +47,11 @@ Public Class API
 
     Try
       'Remove expired items from the collection
-      For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
+      For i As Integer = 1 To CacheItemList.Count
         ' Runs before the lookup so an entry whose ExpiryDateTime has been reached is never
         ' returned.
-        CacheItemList.TryTake(item)
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
       Next
 
       'Does our item exist in the collection (we'll get top most recent item re the where)

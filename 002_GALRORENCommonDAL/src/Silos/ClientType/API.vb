@@ -59,8 +59,9 @@ Public Class API
 
         Try
 
-            For Each _cacheItem In (From item In CacheItemList Where item.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(_cacheItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim _cacheItem As CacheItem = Nothing
+                If CacheItemList.TryTake(_cacheItem) AndAlso _cacheItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(_cacheItem)
             Next
 
 #Disable Warning BC42016 ' Implicit conversion from 'DateTime' to 'Long'.

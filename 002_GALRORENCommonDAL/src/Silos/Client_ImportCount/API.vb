@@ -65,8 +65,9 @@ Namespace Silos.Client_ImportCount
       Try  'Finally
 
         'Remove from the CacheItemList any expired CacheItems.
-        For Each item As CacheItem In (From ci As CacheItem In CacheItemList Where ci.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
         Next
 
         'Determine whether the required CacheItem already exists in the CacheItemList.

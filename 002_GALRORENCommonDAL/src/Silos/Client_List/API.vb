@@ -45,8 +45,9 @@ Public Class API
 
         Try
 
-            For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
 
             ' Newest expiry is tried first, so the most recently fetched matching entry is reused.

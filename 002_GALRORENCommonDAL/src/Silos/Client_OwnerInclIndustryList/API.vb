@@ -57,10 +57,10 @@ Namespace Silos.Client_OwnerInclIndustryList
          Try
 
             'dig each cache item and remove expired
-            Dim itemsToRemove = CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
             ' Expired items are taken out before matching, so an expired set is never served.
-            For Each itemToRemove In itemsToRemove
-               CacheItemList.TryTake(itemToRemove)
+            For i As Integer = 1 To CacheItemList.Count
+               Dim itemToRemove As CacheItem = Nothing
+               If CacheItemList.TryTake(itemToRemove) AndAlso itemToRemove.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(itemToRemove)
             Next
 
             'get most current first so we load small sets over big

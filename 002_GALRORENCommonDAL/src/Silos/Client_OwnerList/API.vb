@@ -77,9 +77,9 @@ Namespace Silos.Client_OwnerList
             End If
 
             'dig each cache item and remove expired
-            Dim itemsToRemove = CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-            For Each itemToRemove In itemsToRemove
-               CacheItemList.TryTake(itemToRemove)
+            For i As Integer = 1 To CacheItemList.Count
+               Dim itemToRemove As CacheItem = Nothing
+               If CacheItemList.TryTake(itemToRemove) AndAlso itemToRemove.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(itemToRemove)
             Next
 
             'get most current first so we load small sets over big

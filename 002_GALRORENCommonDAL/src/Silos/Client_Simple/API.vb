@@ -61,8 +61,9 @@ Namespace Silos.Client_Simple
 
                     ' Expired items are removed before the lookup, so an item past its
                     ' ExpiryDateTime is never returned.
-                    For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-                        CacheItemList.TryTake(item)
+                    For i As Integer = 1 To CacheItemList.Count
+                        Dim item As CacheItem = Nothing
+                        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                     Next
 
                     ' The item that expires last is checked first, so it wins when several cached

@@ -77,8 +77,9 @@ Public Class API
             End If
 
             'Remove expired cache items
-            For Each item In CacheItemList.Where(Function(cacheItem As CacheItem) cacheItem.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             'Check other cache items for suitable data

@@ -49,8 +49,9 @@ Public Class API
       End If
 
       'Remove old cached items
-      For Each item As CacheItem In (From i As CacheItem In CacheItemList Where i.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
       Next
 
       ' Check memory cache for record

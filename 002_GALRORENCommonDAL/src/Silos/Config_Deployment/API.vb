@@ -54,8 +54,9 @@ Namespace Silos.Config_Deployment
                     CompositeUserName = [Result].Data.Rows(0).Field(Of String)(DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
                 End If
 
-                For Each item In (From subitem In CacheItemList Where subitem.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' This takes the item that expires last. When the list is empty, the new CacheItem

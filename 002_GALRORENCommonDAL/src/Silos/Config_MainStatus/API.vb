@@ -41,8 +41,9 @@ Namespace Silos.Config_MainStatus
             Try
 
                 'First remove any stale items from the cache
-                For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'Now try to find a suitable cache item to return

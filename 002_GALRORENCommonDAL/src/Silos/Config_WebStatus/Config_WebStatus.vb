@@ -57,8 +57,9 @@ Namespace Silos.Config_WebStatus
                 End If
 
                 'remove all expired items
-                For Each removeitem As CacheItem In (From cached As CacheItem In CacheItemList Where cached.ExpiryDateTime <= Now)
-                    CacheItemList.TryTake(removeitem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim removeitem As CacheItem = Nothing
+                    If CacheItemList.TryTake(removeitem) AndAlso removeitem.ExpiryDateTime > Now Then CacheItemList.Add(removeitem)
                 Next
 
                 'get the first matching item

@@ -39,8 +39,9 @@ Public Class API
         Try
 
             ' Expire cached items that have "expired"
-            For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(expiredItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim expiredItem As CacheItem = Nothing
+                If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
             Next
 
             ' Newest expiry first, so the latest matching entry wins; capped entries are reused

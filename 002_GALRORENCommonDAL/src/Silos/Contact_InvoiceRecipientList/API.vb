@@ -37,8 +37,9 @@ Namespace Silos.Contact_InvoiceRecipientList
             Try
 
                 ' Expired items are removed before the lookup, so a stale list is never returned.
-                For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(expiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expiredItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
                 Next
 
                 ' Items with the latest expiry are checked first, so the newest copy for a client

@@ -47,8 +47,9 @@ Public Class API
 
 			' Expired items are dropped first. An expiry equal to the current time counts as
 			' expired.
-			For Each item As CacheItem In CacheItemList.Where(Function(ci) Date.Compare(ci.ExpiryDateTime, Date.Now) <= 0)
-				CacheItemList.TryTake(item:=item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso Date.Compare(item.ExpiryDateTime, Date.Now) > 0 Then CacheItemList.Add(item)
 			Next
 
 			' With no key to compare, the item with the latest expiry is used.

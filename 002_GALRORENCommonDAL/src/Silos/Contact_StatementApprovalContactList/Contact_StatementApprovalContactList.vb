@@ -45,8 +45,9 @@ Namespace Silos.Contact_StatementApprovalContactList
             Try
 
                 'Expire items from the cache collection
-                For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'Get the data record from the cache collection

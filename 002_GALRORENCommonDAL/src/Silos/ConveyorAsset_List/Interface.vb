@@ -32,8 +32,9 @@ Public Class API
 		APSV.LastActivityDateTime = Date.Now
 		Try
 			'Retrieve a cached queryresult if available
-			For Each item As CacheItem In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 			Next
 			' Latest expiry first, so the newest entry for the same filters wins.
 			For Each item As CacheItem In CacheItemList.OrderByDescending(Function(i) i.ExpiryDateTime)

@@ -49,8 +49,9 @@ Public Class API
 		Try
 			' Expired items are dropped before the lookup, so an item past ExpiryDateTime is not
 			' returned.
-			For Each item As CacheItem In From expiredItem As CacheItem In CacheItemList Where expiredItem.ExpiryDateTime <= Date.Now
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 			Next
 
 			' Latest expiry first, so the most recently cached item for the lane wins when several

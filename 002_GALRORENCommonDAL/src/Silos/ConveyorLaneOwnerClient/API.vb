@@ -42,8 +42,9 @@ Public Class API
     Try
 
       'EXPIRY CACHE (IF NECESSARY)
-      For Each expiredItem In Me.CacheItemList.Where(Function(item) item.ExpiryDateTime <= Now)
-        Me.CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To Me.CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If Me.CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Now Then Me.CacheItemList.Add(expiredItem)
       Next
 
       ' Reuses the cached item with the latest expiry. If none is left, result keeps its new empty

@@ -62,12 +62,9 @@ Public Class API
       '***********************
       ' Remove expired caches
       '***********************
-      For Each item In CacheItemList.Where(Function(x)
-                                             ' Entries at or past their expiry time are dropped
-                                             ' before the search.
-                                             Return x.ExpiryDateTime <= DateTime.Now
-                                           End Function)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
       Next
 
       '************************

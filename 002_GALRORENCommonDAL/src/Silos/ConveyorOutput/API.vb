@@ -53,8 +53,9 @@ Public Class API
         ' cache hits that never showed it.
         Try
             'remove expired items from the cache
-            For Each item In (From i In CacheItemList Where i.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             'determine if first and last cache is mached

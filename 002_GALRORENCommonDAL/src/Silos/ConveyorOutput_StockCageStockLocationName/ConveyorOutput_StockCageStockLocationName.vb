@@ -41,8 +41,9 @@ Namespace Silos.ConveyorOutput_StockCageStockLocationName
 
 			Try
 				' Expired items are dropped before the lookup, so a stale table is never reused.
-				For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Now Then CacheItemList.Add(item)
 				Next
 				' Items are checked newest expiry first, so the most recent matching load wins.
 				For Each item In CacheItemList.OrderByDescending(Function(i) i.ExpiryDateTime)

@@ -41,8 +41,9 @@ Namespace Silos.ConveyorStatus
 			Try
 
 				' Expired items are removed first, so only unexpired data can be served.
-				For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Now Then CacheItemList.Add(item)
 				Next
 				' The procedure takes no parameters, so the newest unexpired item serves every
 				' call.

@@ -47,8 +47,9 @@ Public Class API
 		Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
 		Try
 			'remove expired items
-			For Each item In Me.CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
-				Me.CacheItemList.TryTake(item)
+			For i As Integer = 1 To Me.CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If Me.CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then Me.CacheItemList.Add(item)
 			Next
 
 			'retrieve most recent notexpired item

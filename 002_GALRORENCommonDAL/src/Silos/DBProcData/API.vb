@@ -44,8 +44,9 @@ Public Class API
 
         Try
             'Remove expired items from cache
-            For Each expiredItem As CacheItem In From item As CacheItem In CacheItemList Where item.ExpiryDateTime <= Date.Now
-                CacheItemList.TryTake(expiredItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim expiredItem As CacheItem = Nothing
+                If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
             Next
 
             'Get the DBProcData

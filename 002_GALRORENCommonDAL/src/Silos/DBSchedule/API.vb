@@ -48,8 +48,9 @@ Namespace Silos.DBSchedule
 
       Try
         ' Tidy up expired items which may exist in the CacheItemList
-        For Each expiredItem In (From item In CacheItemList Where item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
         Next
 
         ' Look for a cache item with the matching parameters 

@@ -42,8 +42,9 @@ Namespace Silos.DBScheduleJob_IsBlackOutTime
             APSV.LastActivityDateTime = DateTime.Now
             Try
                 ' Expire cache items
-                For Each item In (From cacheEntry As CacheItem In CacheItemList Where cacheEntry.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
                 ' Try cache for possible matches
                 For Each item In (From cacheEntry As CacheItem In CacheItemList Order By cacheEntry.ExpiryDateTime Descending)

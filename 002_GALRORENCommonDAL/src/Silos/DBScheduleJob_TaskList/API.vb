@@ -42,8 +42,9 @@ Public Class API
         GALROREN.Common.Helpers.APSV.LastActivityDateTime = Date.Now
         Try
 
-            For Each cacheItem2Remove In Me.CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                Me.CacheItemList.TryTake(New CacheItem)
+            For i As Integer = 1 To Me.CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If Me.CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(item)
             Next
             ' Latest expiry first, so the most recently loaded matching entry wins.
             For Each _cacheItem In Me.CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)

@@ -34,9 +34,9 @@ Public Class API
 
         Try
             'expire cacheitems that are past their expiry datetime
-            For Each item In (From cachedItem As CacheItem In CacheItemList Where cachedItem.ExpiryDateTime <= Date.Now)
-                Dim OutResult = item
-                CacheItemList.TryTake(OutResult)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim OutResult As CacheItem = Nothing
+                If CacheItemList.TryTake(OutResult) AndAlso OutResult.ExpiryDateTime > Date.Now Then CacheItemList.Add(OutResult)
             Next
 
             'exactly match (equal to) the filter parameters supplied (ie IsUserConfigurable = IsUserConfigurable="false")

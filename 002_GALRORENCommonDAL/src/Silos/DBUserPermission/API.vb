@@ -49,8 +49,8 @@ Public Class API
       Dim item As CacheItem
 
       ' Expired entries are taken out first so the search below cannot return them.
-      For Each item In (From expiredItem In CacheItemList Where expiredItem.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
       Next
 
       ' Newest expiry first, so the most recently loaded matching entry wins.

@@ -48,8 +48,9 @@ Namespace Silos.DBUserRoleSecurity
             Try
 
                 ' remove expired cache items
-                For Each expiredItem In CacheItemList.Where(Function(cached) cached.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(expiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expiredItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
                 Next
 
                 ' if in cache & not expired then use cache

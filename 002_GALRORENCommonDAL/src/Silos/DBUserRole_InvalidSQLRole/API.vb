@@ -51,8 +51,9 @@ Namespace Silos.DBUserRole_InvalidSQLRole
 
             Try
                 ' Remove expired items from the cache
-                For Each ExpiredItem As CacheItem In CacheItemList.Where(Function(item) DateTime.Compare(item.ExpiryDateTime, DateTime.Now) <= 0)
-                    CacheItemList.TryTake(ExpiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim ExpiredItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(ExpiredItem) AndAlso DateTime.Compare(ExpiredItem.ExpiryDateTime, DateTime.Now) > 0 Then CacheItemList.Add(ExpiredItem)
                 Next
 
                 ' Use the most recent cached item, if any

@@ -57,10 +57,11 @@ Namespace Silos.DBUser_ByUserName
             Try
 
                 'remove old items
-                For Each item As CacheItem In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
+                For i As Integer = 1 To CacheItemList.Count
                     ' Expired items are taken out before the lookup below, so an item at or past
                     ' its expiry time is never matched.
-                    CacheItemList.TryTake(item)
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'check if cached

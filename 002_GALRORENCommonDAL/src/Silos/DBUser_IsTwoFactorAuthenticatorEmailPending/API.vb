@@ -58,9 +58,9 @@ Public Class API
 
       'Housekeeping - Get rid of old dataset in the list
       '(Which also helps keep the looping efficient further down)
-      For Each item In (From x In CacheItemList
-                        Where x.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
       Next
 
       'Loop thru newest to oldest to find the newest item first (if exists)

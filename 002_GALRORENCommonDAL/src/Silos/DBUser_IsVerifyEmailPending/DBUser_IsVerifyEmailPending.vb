@@ -39,8 +39,9 @@ Public Class API
 		' ExpiryDateTime has passed.
 		Try
 			' --- {CR-02718 6.16.0 Watch for LINQ WHERE with no Parameters
-			For Each oItem As CacheItem In From item In CacheItemList Where item.ExpiryDateTime <= Date.Now
-				Me.CacheItemList.TryTake(oItem)
+			For i As Integer = 1 To Me.CacheItemList.Count
+				Dim oItem As CacheItem = Nothing
+				If Me.CacheItemList.TryTake(oItem) AndAlso oItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(oItem)
 			Next
 			' ---}
 

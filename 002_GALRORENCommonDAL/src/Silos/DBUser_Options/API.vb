@@ -43,10 +43,9 @@ Namespace Silos.DBUser_Options
       Try
         ' Expired items are dropped before the lookup so stale options are never returned. An item
         ' expiring exactly now counts as expired.
-        For Each itemToRemove In (From item In Me.CacheItemList
-            Where item.ExpiryDateTime <= DateTime.Now
-           )
-          CacheItemList.TryTake(itemToRemove)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim itemToRemove As CacheItem = Nothing
+          If CacheItemList.TryTake(itemToRemove) AndAlso itemToRemove.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(itemToRemove)
         Next
 
         'Attempt to use the latest CacheItem object containing the requested dataset

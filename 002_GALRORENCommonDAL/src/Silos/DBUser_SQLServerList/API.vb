@@ -50,8 +50,9 @@ Namespace Silos.DBUser_SQLServerList
             APSV.LastActivityDateTime = Date.Now
             Try
                 'clean cache
-                For Each item As CacheItem In CacheItemList.Where(Function(ci As CacheItem) ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
                 'return cached if available
                 For Each item As CacheItem In CacheItemList.OrderByDescending(Function(ci As CacheItem) ci.ExpiryDateTime)

@@ -165,8 +165,9 @@ Namespace Silos.DBUser_SimpleList
 			APSV.LastActivityDateTime = DateTime.Now
 			Try
 				' Expired entries are removed before matching so a stale result is never reused.
-				For Each ExpiredItem In CacheItemList.Where(Function(data) data.ExpiryDateTime <= Date.Now)
-					CacheItemList.TryTake(ExpiredItem)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim ExpiredItem As CacheItem = Nothing
+					If CacheItemList.TryTake(ExpiredItem) AndAlso ExpiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(ExpiredItem)
 				Next
 				' Latest expiry first, so the most recently fetched matching entry wins.
 				Dim CachedItems = CacheItemList.OrderByDescending(Function(tt) tt.ExpiryDateTime)

@@ -46,8 +46,9 @@ Namespace Silos.DBWebCacheExpiry
 
             Try
                 'delete expired cache records
-                For Each ci In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(ci)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim ci As CacheItem = Nothing
+                    If CacheItemList.TryTake(ci) AndAlso ci.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(ci)
                 Next
 
                 Dim cachedItem As CacheItem

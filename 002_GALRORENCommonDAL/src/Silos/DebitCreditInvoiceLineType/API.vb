@@ -23,8 +23,9 @@ Namespace Silos.DebitCreditInvoiceLineType
 
       Try
         'Remove expired cache items
-        For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
         Next
 
         ' Newest expiry comes first, so the latest copy wins when several items share an ID.

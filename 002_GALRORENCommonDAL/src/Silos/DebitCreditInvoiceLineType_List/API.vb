@@ -45,8 +45,9 @@ Public Class API
         APSV.LastActivityDateTime = DateTime.Now
         Try
 
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Both branches need the same exact InvoiceTypeID match, so a truncated result is

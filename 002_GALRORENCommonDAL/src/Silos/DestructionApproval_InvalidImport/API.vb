@@ -53,8 +53,9 @@ Namespace Silos.DestructionApproval_InvalidImport
             Try
 
                 ' Delete expired items from cache...
-                For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(expiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expiredItem As DAL.Silos.DestructionApproval_InvalidImport.CacheItem = Nothing
+                    If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
                 Next
 
                 ' Try and find a suitable item in the cache...

@@ -45,9 +45,9 @@ Namespace Silos.DestructionCertificate
 			Try
 
 				' Remove expired items...
-				For Each item As DestructionCertificate.CacheItem In (From expiredItem In CacheItemList
-				                                                      Where (expiredItem.ExpiryDateTime <= Date.Now))
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As GALROREN.Common.DAL.Silos.DestructionCertificate.CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 				Next
 				' Find the youngest item...
 				For Each item As CacheItem In From cachedItem As CacheItem In CacheItemList

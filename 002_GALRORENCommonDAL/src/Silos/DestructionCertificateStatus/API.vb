@@ -54,8 +54,9 @@ Namespace Silos.DestructionCertificateStatus
             Try
 
                 ' Delete expired items from cache...
-                For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(expiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expiredItem As DAL.Silos.DestructionCertificateStatus.CacheItem = Nothing
+                    If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
                 Next
 
                 ' Try and find a suitable item in the cache...

@@ -45,10 +45,11 @@ Namespace Silos.DestructionCertificate_AssetList
 
       Try
         'remove any expired cache first
-        For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
+        For i As Integer = 1 To CacheItemList.Count
           ' Expired entries are removed before the lookup, so a table past its expiry is never
           ' returned.
-          CacheItemList.TryTake(expiredItem)
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
         Next
 
         'loop thru each cacheItem and push any match found to the top of the list in our collection

@@ -40,8 +40,9 @@ Public Class API
 
 		Try
 
-			For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(expiredItem)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim expiredItem As CacheItem = Nothing
+				If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
 			Next
 
 			' get the latest expiry date to ensure the non-expired cache item is used, not an expired one

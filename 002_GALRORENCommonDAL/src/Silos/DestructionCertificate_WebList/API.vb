@@ -64,9 +64,10 @@ Namespace Silos.DestructionCertificate_WebList
                     CurrentCompositeUsername = UserCacheItem.Data.Rows(0).Field(Of String)(DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
                 End If
                 'remove out of date cache items
-                For Each CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
+                For i As Integer = 1 To CacheItemList.Count
                     ' An entry whose expiry equals the current time counts as expired.
-                    CacheItemList.TryTake(CacheItem)
+                    Dim CacheItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(CacheItem) AndAlso CacheItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(CacheItem)
                 Next
 
 

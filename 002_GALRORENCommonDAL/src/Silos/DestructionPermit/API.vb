@@ -46,11 +46,9 @@ Namespace Silos.DestructionPermit
             Try
 
                 ' Expired entries go first so the lookup below never returns stale data.
-                For Each item In (From ci In CacheItemList
-                                  Where ci.ExpiryDateTime <= Date.Now)
-
-                    CacheItemList.TryTake(item)
-
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Takes the entry with the latest expiry; if none remain, the new item has no

@@ -45,8 +45,9 @@ Public Class API
 
     Try
 
-      For Each item In (From itm In CacheItemList Where itm.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
       Next
 
       'use the most recent cache item

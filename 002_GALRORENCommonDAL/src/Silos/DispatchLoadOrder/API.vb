@@ -53,10 +53,9 @@ Namespace Silos.DispatchLoadOrder
             Try
 
                 ' Perform some general cache expiry work
-                For Each c In CacheItemList.Where(Function(item) Date.Compare(item.ExpiryDateTime, Date.Now) <= 0)
-                    If CacheItemList.TryTake(c) Then
-                        ' Item is being deleted. No need to actually do anything, we just don't process it further, ready for CLR disposal
-                    End If
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim c As CacheItem = Nothing
+                    If CacheItemList.TryTake(c) AndAlso Date.Compare(c.ExpiryDateTime, Date.Now) > 0 Then CacheItemList.Add(c)
                 Next
 
                 ' First, try to return an existing cached dataset, if caching has been specified

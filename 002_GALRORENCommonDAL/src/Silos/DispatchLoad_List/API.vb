@@ -69,8 +69,9 @@ Public Class API
         ' failed fetch and the cache-hit path where the hourglass was never shown.
         Try
             'Prune any expired cache items to free memory
-            For Each item In (From i In CacheItemList Where i.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             'Process each item, starting with the most recent. If we find a match,

@@ -53,8 +53,9 @@ Namespace Silos.DispatchLoad_SimpleList
                 ' Remove all items from the cache whose cache duration has expired
                 '----------------------------------------------------------------
 
-                For Each item As CacheItem In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 '----------------------------------------------------------------

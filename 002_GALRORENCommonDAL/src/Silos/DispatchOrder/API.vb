@@ -41,8 +41,9 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
 
         Try
-            For Each item In From cached In CacheItemList Where cached.ExpiryDateTime <= Date.Now
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Newest expiry first, so when several cached entries match, the most recently loaded

@@ -41,8 +41,9 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
 
         Try
-            For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Newest expiry is tried first, so the latest load for a key wins; truncated items are

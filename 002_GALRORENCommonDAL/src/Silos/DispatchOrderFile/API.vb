@@ -40,8 +40,9 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
 
         Try
-            For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Newest expiry first; the first item whose key matches is reused, truncated or not.

@@ -53,8 +53,9 @@ Namespace Silos.DispatchOrderStockLocation_LayerList
       Try
 
         'Remove all expired items from the cache
-        For Each expiredItem In Me.CacheItemList.Where(Function(entry) entry.ExpiryDateTime <= DateTime.Now)
-          Me.CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To Me.CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If Me.CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then Me.CacheItemList.Add(expiredItem)
         Next
 
         'Locate the cache item and check it is still in date

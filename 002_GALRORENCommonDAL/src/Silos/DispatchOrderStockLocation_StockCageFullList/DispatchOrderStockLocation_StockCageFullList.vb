@@ -98,8 +98,9 @@ Public Class API
         GALROREN.Common.Helpers.APSV.LastActivityDateTime = Date.Now
         Try
             'Remove expired Cache items
-            For Each expiredItem In (From cached In CacheItemList Where cached.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(expiredItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim expiredItem As CacheItem = Nothing
+                If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
             Next
             ' Newest items come first, so the entry with the latest expiry wins when several
             ' match.

@@ -40,8 +40,9 @@ Namespace Silos.DispatchOrderType
             APSV.LastActivityDateTime = DateTime.Now
             Try
 
-                For Each item As CacheItem In CacheItemList.Where(Function(expiredItem) expiredItem.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
                 ' Takes the entry with the latest expiry without checking parameters, since this
                 ' query has none.

@@ -51,12 +51,9 @@ Public Class API
         Dim username As String = Nothing
         APSV.LastActivityDateTime = Date.Now
         Try
-            For Each existingItem In CacheItemList.
-                              Where(
-                               Function(item2 As CacheItem)
-                                   Return item2.ExpiryDateTime <= Date.Now
-                               End Function)
-                CacheItemList.TryTake(existingItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim existingItem As CacheItem = Nothing
+                If CacheItemList.TryTake(existingItem) AndAlso existingItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(existingItem)
             Next
 
             ' Entries are scanned by latest expiry first, so when several match, the most recently

@@ -56,8 +56,9 @@ Namespace Silos.DispatchOrder_InvalidImport
       Try
 
         'Expire out-of-date cache items, to ensure fresh data is read from db.
-        For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now())
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now() Then CacheItemList.Add(item)
         Next
 
         'Get existing cache item, to query/read from, by matching parameters, otherwise fetch a new cache item and add to collection for future caching.
@@ -279,8 +280,9 @@ Namespace Silos.DispatchOrder_DispatchList
       Try
 
         'Expire out-of-date cache items, to ensure fresh data is read from db.
-        For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now())
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now() Then CacheItemList.Add(item)
         Next
 
         'Get existing cache item, to query/read from, by matching parameters, otherwise fetch a new cache item and add to collection for future caching.

@@ -79,8 +79,9 @@ Namespace Silos.DispatchOrder_List
                 ' --------------------
                 ' Remove expired cache
                 ' --------------------
-                For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(expiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expiredItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
                 Next
 
                 ' --------------------

@@ -42,8 +42,9 @@ Public Class API
         APSV.LastActivityDateTime = DateTime.Now
 
         Try
-            For Each item In CacheItemList.Where(Function(ci) (ci.ExpiryDateTime <= DateTime.Now))
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
 
             ' Newest expiry first, so the most recently loaded qualifying entry wins.

@@ -34,8 +34,9 @@ Public Class API
     Try
 
       ' Expired entries are purged first so the lookup below can never pick a stale one.
-      For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
       Next
 
       ' Latest expiry first, so the most recently fetched match wins. Both branches take the first

@@ -25,8 +25,9 @@ Public Class API
 
         Try
             ' An entry counts as expired once its ExpiryDateTime is at or before Now.
-            For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Now)
-                CacheItemList.TryTake(expiredItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim expiredItem As CacheItem = Nothing
+                If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Now Then CacheItemList.Add(expiredItem)
             Next
             ' Uses the entry that expires last. If none is left, the new empty entry stays and is
             ' loaded below.

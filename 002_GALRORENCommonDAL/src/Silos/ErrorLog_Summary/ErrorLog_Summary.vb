@@ -77,8 +77,9 @@ Namespace Silos.ErrorLog_Summary
             Try
 
                 ' An item whose ExpiryDateTime equals the current time already counts as expired.
-                For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' With no parameters, any unexpired item answers the request, so the first in this

@@ -142,8 +142,9 @@ Namespace Silos.ErrorType
             Dim RowCountString As String = Nothing
 
             Try
-                For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' A truncated item may lack rows for other IDs, so it is reused only for an exact

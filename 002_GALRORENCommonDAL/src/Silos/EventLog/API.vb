@@ -47,9 +47,9 @@ Public Class API
         Try
 
             'Expire any cache (in time or records) for this type of cache.
-            For Each item As CacheItem In (From cached In CacheItemList
-                                            Where (cached.ExpiryDateTime <= Date.Now))
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             'Try get the cache based on the parameters, priortising newer items.

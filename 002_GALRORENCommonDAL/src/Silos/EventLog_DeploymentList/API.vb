@@ -38,10 +38,11 @@ Namespace Silos.EventLog_DeploymentList
             Try
 
                 ' Remove ALL expired cache items
-                For Each item In CacheItemList.Where(Function(expiredItem) expiredItem.ExpiryDateTime <= Date.Now)
+                For i As Integer = 1 To CacheItemList.Count
                     ' Expired items are dropped before the lookup, so a match found below has not
                     ' expired.
-                    CacheItemList.TryTake(item)
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Try to find a non-expired result in cache

@@ -36,9 +36,10 @@ Namespace Silos.EventLog_InProgressList
             Try
 
                 ' Remove ALL expired cache items
-                For Each item In CacheItemList.Where(Function(expiredItem) expiredItem.ExpiryDateTime <= Date.Now)
+                For i As Integer = 1 To CacheItemList.Count
                     ' Purging first means any item matched below is still within its expiry.
-                    CacheItemList.TryTake(item)
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Try to find a non-expired result in cache

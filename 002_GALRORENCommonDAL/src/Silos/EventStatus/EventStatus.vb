@@ -37,8 +37,9 @@ Namespace Silos.EventStatus
 
             Try
                 'expire cache
-                For Each cache As CacheItem In (From item As CacheItem In CacheItemList Where item.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(cache)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim cache As CacheItem = Nothing
+                    If CacheItemList.TryTake(cache) AndAlso cache.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(cache)
                 Next
 
                 'see if cache already exists

@@ -49,8 +49,9 @@ Public Class API
 
 
       'clear out any expired caches
-      For Each expiredItem In (From item In CacheItemList Where item.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
       Next
 
       'and see if there's a relevant cache object - if so use it

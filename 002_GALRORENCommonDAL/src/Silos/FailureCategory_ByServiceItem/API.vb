@@ -40,8 +40,9 @@ Public Class API
 
         Try
             ' Remove expired cache items
-            For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Now)
-                CacheItemList.TryTake(expiredItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim expiredItem As CacheItem = Nothing
+                If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Now Then CacheItemList.Add(expiredItem)
             Next
 
             ' Look for a matching cache item

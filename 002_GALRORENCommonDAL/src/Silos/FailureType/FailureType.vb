@@ -35,8 +35,9 @@ Public Class API
         Dim ErrorMessage As String = Nothing
         APSV.LastActivityDateTime = DateTime.Now
         Try
-            For Each item As CacheItem In CacheItemList.Where(Function(i As CacheItem) i.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
             ' Entries with the latest expiry are checked first, so the most recent matching load
             ' is reused.

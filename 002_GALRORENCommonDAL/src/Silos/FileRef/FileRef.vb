@@ -62,8 +62,9 @@ Public Class API
                 compositeUsername = securityResult.Data.Rows(0).Field(Of String)(Silos.DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
             End If
 
-            For Each item In CacheItemList.Where(Function(cacheEntry) cacheEntry.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item) ' expire (mark for deletion) all items that are beyond their expiry date
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
 
             ' With the newest expiry first, the most recently added entry wins when several match

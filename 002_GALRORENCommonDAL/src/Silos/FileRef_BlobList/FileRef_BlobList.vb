@@ -40,8 +40,9 @@ Public Class API
 		Try
 
 			' Clear expired cache items
-			For Each item In CacheItemList.Where(Function(ByVal ci As CacheItem) ci.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 			Next
 
 			' Get the maximum tick count cache item for the root

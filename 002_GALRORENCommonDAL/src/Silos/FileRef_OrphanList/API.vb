@@ -54,8 +54,9 @@ Namespace Silos.FileRef_OrphanList
 
 			Try
 				'Remove any expired items from the cache
-				For Each item In (From expiredItem In CacheItemList Where expiredItem.ExpiryDateTime <= Date.Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 				Next
 
 				'See if we can serve one from the cache.

@@ -94,8 +94,9 @@ Namespace Silos.FileSubType
 #Region "Cache Eviction"
 
         'evict items where expiry date has expired
-        For Each cacheitem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(cacheitem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim cacheitem As CacheItem = Nothing
+          If CacheItemList.TryTake(cacheitem) AndAlso cacheitem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(cacheitem)
         Next
 
 #End Region

@@ -40,9 +40,10 @@ Public Class API
 
     Try
       'Clear the expired cachedItems.
-      For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
+      For i As Integer = 1 To CacheItemList.Count
         ' Runs before the lookup on every Get, so items already past expiry are not returned.
-        CacheItemList.TryTake(item)
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
       Next
 
       'See if we already have this in cache.

@@ -43,8 +43,9 @@ Namespace Silos.ForeignAsset_ConsignmentRecipientList
 
         'Clear the cache of any expired items*********
 
-        For Each discard As CacheItem In CacheItemList.Where(Function(cached) cached.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(discard)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim discard As CacheItem = Nothing
+          If CacheItemList.TryTake(discard) AndAlso discard.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(discard)
         Next
 
         'Get any currently cached items that match our criteria**************

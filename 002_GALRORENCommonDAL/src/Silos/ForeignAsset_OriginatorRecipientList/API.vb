@@ -43,8 +43,9 @@ Namespace Silos.ForeignAsset_OriginatorRecipientList
 
                 ' Expired entries are removed first, so the lookup below can only return a live
                 ' result.
-                For Each item As CacheItem In (From ci In CacheItemList Where ci.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' The newest expiry is tried first, so the most recently loaded matching result

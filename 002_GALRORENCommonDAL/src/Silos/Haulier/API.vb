@@ -49,8 +49,9 @@ Public Class API
         LastActivityDateTime = DateTime.Now
 
         Try
-            For Each item In CacheItemList.Where(Function(entry As CacheItem) (entry.ExpiryDateTime <= Date.Now)).ToList()
-                _CacheItemList.TryTake(Nothing)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
             ' Entries that expire latest are tried first. A capped entry holds only part of its
             ' result, so it is reused only for exactly the same filters. An uncapped entry holds

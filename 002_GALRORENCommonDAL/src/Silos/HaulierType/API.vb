@@ -42,8 +42,9 @@ Namespace Silos.HaulierType
             Try
 
                 ' Expired entries are removed first, so only a live result can be reused.
-                For Each item As CacheItem In (From ci In CacheItemList Where ci.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Every remaining item matches, so the one with the latest expiry is taken without

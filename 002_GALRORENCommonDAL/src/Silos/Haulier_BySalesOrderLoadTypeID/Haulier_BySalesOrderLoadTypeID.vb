@@ -61,9 +61,9 @@ Namespace Silos.Haulier_BySalesOrderLoadTypeID
             Try
 
                 'Get rid of any expired items
-                For Each ExpiredItem As CacheItem In CacheItemList.Where(
-                    Function(cached) cached.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(ExpiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim ExpiredItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(ExpiredItem) AndAlso ExpiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(ExpiredItem)
                 Next
 
                 'Loop all non-expired CacheItems, newest to oldest

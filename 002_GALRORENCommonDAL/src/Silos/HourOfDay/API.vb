@@ -59,8 +59,9 @@ Namespace Silos.HourOfDay
             Try
 
                 ' Clear expired caches
-                For Each item As CacheItem In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Find the most recent cached collection

@@ -50,9 +50,9 @@ Namespace Silos.InvoiceFrequency
             Try
 
                 'Housekeeping
-                For Each item In (From ci In CacheItemList
-                                  Where ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As GALROREN.Common.DAL.Silos.InvoiceFrequency.CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'Attempt to get the latest valid cache item

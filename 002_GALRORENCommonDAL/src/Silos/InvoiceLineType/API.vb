@@ -52,9 +52,9 @@ Namespace Silos.InvoiceLineType
             Try
 
                 'Housekeeping
-                For Each item In (From ci In CacheItemList
-                                  Where ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As GALROREN.Common.DAL.Silos.InvoiceLineType.CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'Attempt to get the latest valid cache item

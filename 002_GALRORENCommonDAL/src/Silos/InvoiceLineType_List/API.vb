@@ -53,9 +53,9 @@ Namespace Silos.InvoiceLineType_List
             Try
 
                 'Housekeeping
-                For Each item In (From ci In CacheItemList
-                                  Where ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As GALROREN.Common.DAL.Silos.InvoiceLineType_List.CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'Attempt to get the latest valid cache item

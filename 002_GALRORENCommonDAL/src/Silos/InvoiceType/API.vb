@@ -58,8 +58,9 @@ Public Class API
       End If
 
       'Delete expired items
-      For Each expiredItem In CacheItemList.Where(Function(innerItem) innerItem.ExpiryDateTime <= DateTime.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
       Next
 
       'Find best match to queried parameters where condition match or no condition, order by descending expiry to get latest first.

@@ -93,8 +93,9 @@ Public Class API
         Try
 
             '#### remove all the expired items from the list
-            For Each _item In (From item In CacheItemList Where item.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(_item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim _item As CacheItem = Nothing
+                If CacheItemList.TryTake(_item) AndAlso _item.ExpiryDateTime > Date.Now Then CacheItemList.Add(_item)
             Next
 
             '#### try to find a match from the remaining cached items

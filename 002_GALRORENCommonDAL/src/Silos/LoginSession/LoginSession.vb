@@ -46,8 +46,9 @@ Namespace Silos.LoginSession
 
 			Try
 
-				For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
 				Next
 
 				' Latest expiry first, so when several items match, the most recently fetched one

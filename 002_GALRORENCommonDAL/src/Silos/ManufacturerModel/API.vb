@@ -59,12 +59,9 @@ Namespace Silos.ManufacturerModel
             Try
 
                 ' remove all the expired cache items
-                For Each expiredItem As CacheItem In CacheItemList.
-                            Where(
-                                    Function(item)
-                                        Return item.ExpiryDateTime <= Date.Now
-                                    End Function)
-                    CacheItemList.TryTake(expiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expiredItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
                 Next
 
                 ' check if the cache contains the required item

@@ -49,8 +49,9 @@ Public Class API
         Try
 
             ' Expired items are dropped first, so the search below skips anything past its expiry.
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Latest expiry first, so the longest-lived match wins when several exist.

@@ -47,8 +47,9 @@ Public Class API
         Try
 
             ' Expired items are removed first, so only unexpired items can be returned.
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Latest expiry first, so the longest-lived match wins.

@@ -40,8 +40,9 @@ Namespace Silos.Manufacturer_InclUnknown
 
             Try
 
-                For Each item As CacheItem In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Items are scanned latest expiry first, so the first one taken is the most

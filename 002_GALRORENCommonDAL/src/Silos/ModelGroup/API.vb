@@ -42,8 +42,9 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
         Try
             'Purge old items
-            For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             'Find First Matching

@@ -59,8 +59,9 @@ Namespace Silos.ModelGroupItem
             APSV.LastActivityDateTime = DateTime.Now
             Try
                 'remove any which have expired
-                For Each lExpired In (From item In CacheItemList Where item.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(lExpired)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim lExpired As CacheItem = Nothing
+                    If CacheItemList.TryTake(lExpired) AndAlso lExpired.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(lExpired)
                 Next
 
                 'check for meeting requirements

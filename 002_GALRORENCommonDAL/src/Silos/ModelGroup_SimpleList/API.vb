@@ -49,8 +49,9 @@ Public Class API
         Try
 
             'Drop all which expired
-            For Each item In (From cachedItem In CacheItemList Where cachedItem.ExpiryDateTime <= System.DateTime.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As ModelGroup_SimpleList.CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > System.DateTime.Now Then CacheItemList.Add(item)
             Next
 
             ' Newest entries are tried first, so the latest load wins when several entries match.

@@ -26,10 +26,9 @@ Partial Public Class API
     Try
 
       'clean up expired items. Doesnt need to run once per IDs whatsoever, just once per query
-      For Each item In (From cacheItem In CacheItemList
-                        Where cacheItem.ExpiryDateTime <= Date.Now
-                        Select cacheItem)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
       Next
 
       '21-01-2016 Have to filter out data from cache if it was cached with a larger number of parameters

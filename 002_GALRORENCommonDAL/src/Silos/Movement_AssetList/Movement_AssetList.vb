@@ -43,8 +43,9 @@ Namespace Silos.Movement_AssetList
 #Region "Access the latest cache or get it from the db"
             Try
 
-                For Each item In (From cached In CacheItemList Where cached.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Entries with the latest expiry are checked first, so when several match, the one

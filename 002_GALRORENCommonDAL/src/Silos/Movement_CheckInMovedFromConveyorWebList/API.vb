@@ -73,8 +73,9 @@ Namespace Silos.Movement_CheckInMovedFromConveyorWebList
           End If
         End If
 
-        For Each item_ As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(item_)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item_ As CacheItem = Nothing
+          If CacheItemList.TryTake(item_) AndAlso item_.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item_)
         Next
 
         ' Newest expiry first, so the latest matching entry wins when several match.

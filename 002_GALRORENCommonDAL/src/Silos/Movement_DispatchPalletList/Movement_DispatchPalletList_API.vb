@@ -86,8 +86,9 @@ Namespace Silos.Movement_DispatchPalletList
             Try
 
                 ' The following statement removes expired cache items
-                For Each item In Me.CacheItemList.Where(Function(ci As CacheItem) ci.ExpiryDateTime <= DateTime.Now)
-                    Me.CacheItemList.TryTake(item)
+                For i As Integer = 1 To Me.CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If Me.CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then Me.CacheItemList.Add(item)
                 Next
 
                 ' Latest expiry first, so the matching entry that expires last is used. A

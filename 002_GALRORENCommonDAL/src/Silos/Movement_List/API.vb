@@ -70,8 +70,9 @@ Function [Get](Optional ByVal AddedFromDate As DateTime? = Nothing, _
 
     Try
         'Remove any Expired Items
-        For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-            CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+            Dim expiredItem As CacheItem = Nothing
+            If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
         Next
         'Is there any usable data already within Cache
         For Each cachedItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)

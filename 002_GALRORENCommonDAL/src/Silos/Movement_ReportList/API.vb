@@ -82,8 +82,9 @@ Namespace Silos.Movement_ReportList
             ' failed fetch.
             Try
                 '// remove expired items
-                For Each expired In (From cached In CacheItemList Where cached.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(expired)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expired As CacheItem = Nothing
+                    If CacheItemList.TryTake(expired) AndAlso expired.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expired)
                 Next
 
                 '// check item and more recent items to see if they have an exact state match but can service the filter request

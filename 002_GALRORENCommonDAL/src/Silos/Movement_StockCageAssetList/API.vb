@@ -67,8 +67,9 @@ Public Class API
     ' Stamped on cache hits as well as on database loads.
     APSV.LastActivityDateTime = DateTime.Now
     Try
-      For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
       Next
       ' The newest expiry is checked first. Capped or not, reuse needs an exact filter match, with
       ' Nothing matching only Nothing.

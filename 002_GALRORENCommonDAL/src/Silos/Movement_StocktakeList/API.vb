@@ -62,8 +62,9 @@ Public Class API
     Dim DataConversionError As String = Nothing
     APSV.LastActivityDateTime = DateTime.Now
     Try
-      For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
       Next
       For Each cachedItem As CacheItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)
         ' A capped list may lack rows for other locations, so it is reused only when both

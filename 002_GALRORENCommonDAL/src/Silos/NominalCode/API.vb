@@ -46,8 +46,9 @@ Namespace Silos.NominalCode
       Try
 
         ' Remove all the expired cache items.
-        For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
         Next
 
         ' Get most recent cache item and see if it is usable.

@@ -59,8 +59,9 @@ Namespace Silos.PermissionType
 			APSV.LastActivityDateTime = Now()
 			Try
 				'Clean up the cache - remove any timed out data
-				For Each dataItem In (From cached In CacheItemList Where cached.ExpiryDateTime <= Now())
-					CacheItemList.TryTake(dataItem)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim dataItem As CacheItem = Nothing
+					If CacheItemList.TryTake(dataItem) AndAlso dataItem.ExpiryDateTime > Now() Then CacheItemList.Add(dataItem)
 				Next
 				'Get the current cache item - just the most recent
 				For Each dataItem In (From cached In CacheItemList Order By cached.ExpiryDateTime Descending)

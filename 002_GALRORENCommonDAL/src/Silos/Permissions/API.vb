@@ -41,8 +41,9 @@ Public Class API
 		' serves any request, since ApplyLinq filters it afterwards.
 		Try
 			'first clear expired items from the cache
-			For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 			Next
 
 			'now find out if there is a item in the cache

@@ -49,8 +49,9 @@ Public Class API
 			End If
 
 			'first clear expired items from the cache
-			For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 			Next
 
 			'now find out if there is a item in the cache

@@ -59,8 +59,9 @@ Namespace Silos.PickList
 
         'Flush expired items
         With CacheItemList
-          For Each item As CacheItem In .Where(Function(i) i.ExpiryDateTime <= Date.Now)
-            .TryTake(item)
+          For i As Integer = 1 To .Count
+            Dim item As CacheItem = Nothing
+            If .TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then .Add(item)
           Next
         End With
         ' Among the matching items, the one that expires last wins. Truncated (IsMaxRows) items

@@ -34,8 +34,9 @@ Public Class API
 
 		Try
 
-			For Each expiredItem As CacheItem In (From ci In CacheItemList Where ci.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(expiredItem)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim expiredItem As CacheItem = Nothing
+				If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
 			Next
 
 			' Newest entries come first, so when several entries match, the most recently loaded

@@ -37,8 +37,9 @@ Namespace Silos.PickListItem_DispatchOrderStockLocation
 				'************** Process cache expiry checks and operations.
 				With CacheItemList
 					' Expired entries are removed first so the search below can never match them.
-					For Each lItem As CacheItem In .Where(Function(item) item.ExpiryDateTime <= Date.Now)
-						CacheItemList.TryTake(lItem)
+					For i As Integer = 1 To .Count
+						Dim lItem As CacheItem = Nothing
+						If CacheItemList.TryTake(lItem) AndAlso lItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(lItem)
 					Next
 				End With
 				'************** Attempt to retrieve the required cache item and if found then cache still exists. 

@@ -36,8 +36,9 @@ Namespace Silos.PickListItem_List
 			APSV.LastActivityDateTime = Date.Now
 			Try
 				'************** Process cache expiry checks and operations.
-				For Each lItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-					CacheItemList.TryTake(lItem)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim lItem As CacheItem = Nothing
+					If CacheItemList.TryTake(lItem) AndAlso lItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(lItem)
 				Next
 				'************** Attempt to retrieve the required cache item and if found then cache still exists. 
 				For Each lItem As CacheItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)

@@ -62,8 +62,9 @@ Namespace Silos.PickListStatus
 
         'Flush expired items
         With CacheItemList
-          For Each item As CacheItem In .Where(Function(i) i.ExpiryDateTime <= Date.Now)
-            .TryTake(item)
+          For i As Integer = 1 To .Count
+            Dim item As CacheItem = Nothing
+            If .TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then .Add(item)
           Next
         End With
         ' The item that expires last is taken. The loop stops after the first item.

@@ -39,8 +39,9 @@ Public Class API
 		Try
 
 			'delete all expired CacheItems
-			For Each item In CacheItemList.Where(Function(x) (x.ExpiryDateTime <= Date.Now))
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 			Next
 
 			'seek newest matching CacheItem

@@ -51,8 +51,9 @@ Public Class API
       Try
 
         ' An entry counts as expired once its ExpiryDateTime is at or before now.
-        For Each item As CacheItem In (From item1 As CacheItem In Me.CacheItemList Where item1.ExpiryDateTime <= Date.Now)
-          Me.CacheItemList.TryTake(item)
+        For i As Integer = 1 To Me.CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If Me.CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(item)
         Next
 
         ' The entry with the latest expiry is returned as the cached instance itself, not a copy.

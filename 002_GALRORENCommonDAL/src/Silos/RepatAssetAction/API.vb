@@ -64,8 +64,9 @@ Namespace Silos.RepatAssetAction
 
             Try
                 ' expire any overdue items
-                For Each item As CacheItem In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' check if we already have the this item in cache

@@ -68,10 +68,9 @@ Namespace Silos.RepatAssetActionFile
 			Try
 
 				'expire old cache entries
-				For Each cacheItem In CacheItemList.Where(Function(c)
-															   Return CDate(c.ExpiryDateTime) <= Date.Now
-														   End Function)
-					CacheItemList.TryTake(cacheItem)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim cacheItem As CacheItem = Nothing
+					If CacheItemList.TryTake(cacheItem) AndAlso cacheItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(cacheItem)
 				Next
 
 				'get a live item if one exists

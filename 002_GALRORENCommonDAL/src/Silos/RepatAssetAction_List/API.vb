@@ -36,8 +36,9 @@ Namespace Silos.RepatAssetAction_List
 
 
         ' Expired items are dropped first so the lookup below can never return them.
-        For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= System.DateTime.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > System.DateTime.Now Then CacheItemList.Add(item)
         Next
 
 

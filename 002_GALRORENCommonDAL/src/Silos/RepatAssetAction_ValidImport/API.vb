@@ -33,8 +33,9 @@ Public Class API
 
         GALROREN.Common.Helpers.APSV.LastActivityDateTime = Date.Now
         Try
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
             ' Latest expiry first, so the newest matching load wins. Both branches match the same
             ' way, so a truncated result is reused like a full one.

@@ -33,8 +33,9 @@ Public Class API
             APSV.LastActivityDateTime = DateTime.Now
             Try
                 'remove expired items
-                For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
                 
                 For Each item In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime) 

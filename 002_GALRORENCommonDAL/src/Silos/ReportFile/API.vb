@@ -76,8 +76,9 @@ Namespace Silos.ReportFile
         End If
 
         'housekeeping
-        For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
         Next
 
         'specific and sorted

@@ -37,8 +37,9 @@ Namespace Silos.ReportFile_Pending
 			APSV.LastActivityDateTime = DateTime.Now
 			Try
 
-				For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-					CacheItemList.TryTake(expiredItem)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim expiredItem As CacheItem = Nothing
+					If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
 				Next
 
 				' When several unexpired entries exist, the one that expires last is served.

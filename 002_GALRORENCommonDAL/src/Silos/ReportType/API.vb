@@ -79,9 +79,10 @@ Public Class API
       End If
 
       'Remove expired cache
-      For Each expiredItem As CacheItem In CacheItemList.Where(Function(p) p.ExpiryDateTime <= Date.Now)
+      For i As Integer = 1 To CacheItemList.Count
         ' Expired entries are removed before the lookup, so an expired entry is never returned.
-        CacheItemList.TryTake(expiredItem)
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
       Next
 
       'Try getting item from cache

@@ -59,8 +59,9 @@ Public Class API
     Try
 
       'Remove expired cache
-      For Each expiredItem As CacheItem In CacheItemList.Where(Function(p) p.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
       Next
 
       'Try getting cacheitem from cache

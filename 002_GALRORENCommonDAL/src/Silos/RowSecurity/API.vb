@@ -44,8 +44,9 @@ Namespace Silos.RowSecurity
             Try
 
                 'Expire the cache
-                For Each existingItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(existingItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim existingItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(existingItem) AndAlso existingItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(existingItem)
                 Next
 
                 For Each existingItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)

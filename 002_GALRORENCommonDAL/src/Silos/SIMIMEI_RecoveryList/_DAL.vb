@@ -37,8 +37,9 @@ Namespace Silos.SIMIMEI_RecoveryList
       Try
         ' Items whose expiry is now or earlier are removed before matching, so they are never
         ' served.
-        For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) DateTime.Compare(item.ExpiryDateTime, DateTime.Now) <= 0)
-          CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso DateTime.Compare(expiredItem.ExpiryDateTime, DateTime.Now) > 0 Then CacheItemList.Add(expiredItem)
         Next
 
         ' The cache key is all four arguments. Among matching items, the one expiring last wins.

@@ -48,8 +48,9 @@ Public Class API
     Try
 
       ' Flush any expired cache items
-      For Each item As CacheItem In CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
       Next
 
       ' The procedure takes no criteria, so any cached item answers the call. The one with the

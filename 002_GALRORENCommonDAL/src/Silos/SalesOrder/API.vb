@@ -65,8 +65,9 @@ Public Class API
 
 
 			'Delete any Cache that has definitely expired whenever anyone tries to find something in the Cache
-			For Each expiredItem As CacheItem In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(expiredItem)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim expiredItem As CacheItem = Nothing
+				If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
 			Next
 
 

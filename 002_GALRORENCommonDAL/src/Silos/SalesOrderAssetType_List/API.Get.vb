@@ -77,9 +77,10 @@ Namespace Silos.SalesOrderAssetType_List
       Try
 
         ' Step 1. Clean out expired items
-        For Each item As CacheItem In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
+        For i As Integer = 1 To CacheItemList.Count
           ' Dont mind about the return status...
-          CacheItemList.TryTake(item)
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
         Next
 
         ' Step 2. See if there is an existing Non-Expired cache item

@@ -66,10 +66,11 @@ Public Class API
             'Cache Item
 
             'Clean up cache
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
+            For i As Integer = 1 To CacheItemList.Count
                 ' Expired items are removed before the lookup, so an item past ExpiryDateTime is
                 ' never returned.
-                CacheItemList.TryTake(item)
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
 
             'Check if cache item is already loaded

@@ -62,8 +62,9 @@ Public Class API
             End If
 
             ' An entry counts as expired once its ExpiryDateTime is at or before now.
-            For Each expiredItem In From ci In CacheItemList Where ci.ExpiryDateTime <= Date.Now
-                CacheItemList.TryTake(expiredItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim expiredItem As CacheItem = Nothing
+                If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
             Next
 
             ' Entries are scanned newest expiry first, so the most recently cached match is

@@ -43,8 +43,9 @@ Public Class API
         Try
 
             ' Remove all expired items
-            For Each item In From i In Me.CacheItemList Where i.ExpiryDateTime <= Date.Now
-                Me.CacheItemList.TryTake(item)
+            For i As Integer = 1 To Me.CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If Me.CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(item)
             Next
 
             ' Check if there is an existing cacheItem, grab the first newest one

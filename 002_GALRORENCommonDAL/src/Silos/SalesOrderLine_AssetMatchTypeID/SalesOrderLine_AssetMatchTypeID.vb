@@ -147,8 +147,9 @@ Public Class API
         End If
       End If
 
-      For Each item As CacheItem In From cacheItems In CacheItemList Where cacheItems.ExpiryDateTime <= Date.Now()
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now() Then CacheItemList.Add(item)
       Next
 
       ' Newest expiry first, so the most recently cached match wins.

@@ -46,8 +46,9 @@ Namespace Silos.SalesOrderLine_AssetSerialNoList
             Try
 
                 'Remove all expired cache items
-                For Each item As CacheItem In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'Get cached item with the highest expiry

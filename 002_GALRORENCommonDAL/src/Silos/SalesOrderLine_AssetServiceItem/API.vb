@@ -39,8 +39,9 @@ Namespace Silos.SalesOrderLine_AssetServiceItem
             APSV.LastActivityDateTime = Date.Now
             Try
                 'clear expired items from cache
-                For Each cachedItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(cachedItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim cachedItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(cachedItem) AndAlso cachedItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(cachedItem)
                 Next
                 'get matching item from cache
                 For Each cachedItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)

@@ -59,9 +59,9 @@ Namespace Silos.SalesOrderLine_ByAssetID
             ' reaches the current local time.
             Try
                 'Remove any expired
-                For Each item In (From i In CacheItemList Where i.ExpiryDateTime <= DateTime.Now)
-                    Dim value As CacheItem = item
-                    CacheItemList.TryTake(value)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim value As CacheItem = Nothing
+                    If CacheItemList.TryTake(value) AndAlso value.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(value)
                 Next
 
                 'Find the cache item.

@@ -38,8 +38,9 @@ Public Class API
         GALROREN.Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
         Try
             'remove expired items
-            For Each deleteCR In From item In CacheItemList Where item.ExpiryDateTime <= DateTime.Now
-                CacheItemList.TryTake(deleteCR)
+            For n As Integer = 1 To CacheItemList.Count
+                Dim deleteCR As CacheItem = Nothing
+                If CacheItemList.TryTake(deleteCR) AndAlso deleteCR.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(deleteCR)
             Next
 
             ' Latest expiry first, so the most recently fetched match is reused.

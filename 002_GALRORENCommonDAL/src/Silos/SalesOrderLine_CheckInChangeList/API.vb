@@ -60,8 +60,9 @@ Public Class API
 
         Try
             'remove expired cache items from the list of cache items
-            For Each item In CacheItemList.Where(Function(i) Date.Compare(i.ExpiryDateTime, Date.Now) <= 0)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso Date.Compare(item.ExpiryDateTime, Date.Now) > 0 Then CacheItemList.Add(item)
             Next
 
             'find a cache item that matches the provided paramters, or use the new cache item

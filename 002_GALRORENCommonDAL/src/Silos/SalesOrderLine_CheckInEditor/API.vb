@@ -70,8 +70,9 @@ Namespace Silos.SalesOrderLine_CheckInEditor
         End If
 
         'Clean expired cache
-        For Each item As CacheItem In CacheItemList.Where(Function(i) i.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As GALROREN.Common.DAL.Silos.SalesOrderLine_CheckInEditor.CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
         Next
 
         'Search cache for existing data

@@ -65,8 +65,9 @@ Namespace Silos.SalesOrderLine_CheckedInWebList
 
                 End If
 
-                For Each item As CacheItem In CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Newest expiry first, so the most recently cached match wins.

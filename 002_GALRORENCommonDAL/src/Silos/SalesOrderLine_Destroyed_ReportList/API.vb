@@ -41,8 +41,9 @@ Namespace Silos.SalesOrderLine_Destroyed_ReportList
 				'*********************************************************************************************************
 				'* Remove expired data
 				'*********************************************************************************************************
-				For Each itemToDelete In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-					CacheItemList.TryTake(itemToDelete)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim itemToDelete As CacheItem = Nothing
+					If CacheItemList.TryTake(itemToDelete) AndAlso itemToDelete.ExpiryDateTime > Date.Now Then CacheItemList.Add(itemToDelete)
 				Next
 
 				'**********************************************************************************************************

@@ -42,8 +42,9 @@ Public Class API
 
 		Try
 			'delete expired cache entries
-			For Each item2 In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(item2)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item2 As CacheItem = Nothing
+				If CacheItemList.TryTake(item2) AndAlso item2.ExpiryDateTime > Date.Now Then CacheItemList.Add(item2)
 			Next
 
 			' find an existing cache item

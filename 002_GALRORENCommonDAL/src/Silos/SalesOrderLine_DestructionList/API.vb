@@ -38,8 +38,9 @@ Namespace Silos.SalesOrderLine_DestructionList
 
       Try
         '2) tidy the cache - remove expired items
-        For Each item In CacheItemList.Where(Function(ci As CacheItem) ci.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
         Next
 
         '3) try to match the cacheItem - special search Get

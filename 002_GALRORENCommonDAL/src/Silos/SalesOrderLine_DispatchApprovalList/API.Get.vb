@@ -58,8 +58,9 @@ Namespace Silos.SalesOrderLine_DispatchApprovalList
                 ' PREPARE DATA FOR PROCESSING
                 '=========================
                 ' Remove any expired Items
-                For Each item In (From item1 In CacheItemList Where item1.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Get Most recent Item

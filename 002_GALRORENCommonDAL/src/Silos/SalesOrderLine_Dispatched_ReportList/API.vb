@@ -38,8 +38,9 @@ Public Class API
             ' If a get is called then clean up any old stuff in the cache
             ' First dispose of any old data and remove from the cache
 
-            For Each item In From itm In CacheItemList Where itm.ExpiryDateTime <= Date.Now
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Now check the cache for a match

@@ -99,8 +99,9 @@ Public Class API
 
         Try
             'Remove any expired cache items...
-            For Each cachedItem In CacheItemList.Where(Function(entry) entry.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(cachedItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim cachedItem As CacheItem = Nothing
+                If CacheItemList.TryTake(cachedItem) AndAlso cachedItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(cachedItem)
             Next
 
             'Get the latest cache item that is the most current and can satisfy the query,

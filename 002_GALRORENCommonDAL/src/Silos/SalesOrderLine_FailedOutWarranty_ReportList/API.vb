@@ -72,9 +72,9 @@ Public Class API
 
         Try
             ' RULE: Delete all Expired CacheItems
-            For Each item In (From i In CacheItemList
-                              Where i.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' RULE: Determine the most recent Valid CacheItem

@@ -36,8 +36,9 @@ Public Class API
         Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
         Try
             ' Expire any old records.
-            For Each cachedItem In From item1 As CacheItem In CacheItemList Where item1.ExpiryDateTime <= DateTime.Now
-                CacheItemList.TryTake(cachedItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim cachedItem As CacheItem = Nothing
+                If CacheItemList.TryTake(cachedItem) AndAlso cachedItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(cachedItem)
             Next
 
             ' Exact Match: Return an item which exactly matches the current request.

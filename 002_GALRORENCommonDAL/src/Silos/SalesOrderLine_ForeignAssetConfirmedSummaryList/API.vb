@@ -51,8 +51,9 @@ Namespace Silos.SalesOrderLine_ForeignAssetConfirmedSummaryList
 			Try
 
 				' purge expired cache items....
-				For Each expiredItem In (From item In CacheItemList Where item.ExpiryDateTime <= DateTime.Now)
-					CacheItemList.TryTake(expiredItem)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim expiredItem As CacheItem = Nothing
+					If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
 				Next
 
 				' try to retrieve cache...

@@ -60,8 +60,9 @@ Namespace Silos.SalesOrderLine_ForeignAssetDecisionInProgressList
                 ' Our cache should be tested for stored items that have expired before 
                 ' accessing the cache.
 
-                For Each item In (CacheItemList.Where(Function(expired) expired.ExpiryDateTime <= DateTime.Now))
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Loop through the cache to find a match.

@@ -60,8 +60,9 @@ Namespace Silos.SalesOrderLine_ForeignAssetDispatchDestructionList
       APSV.LastActivityDateTime = DateTime.Now()
       Try
 
-        For Each expiredItem As CacheItem In Me.CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-          Me.CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To Me.CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If Me.CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then Me.CacheItemList.Add(expiredItem)
         Next
 
         ' Entries with the latest expiry are checked first, so the freshest match wins when

@@ -45,8 +45,9 @@ Public Class API
     APSV.LastActivityDateTime = Date.Now
     Try
       ' Expired items are removed first, so the lookup below cannot pick a stale table.
-      For Each itm In CacheItemList.Where(Function(ci As CacheItem) ci.ExpiryDateTime <= DateTime.Now)
-        CacheItemList.TryTake(itm)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim itm As CacheItem = Nothing
+        If CacheItemList.TryTake(itm) AndAlso itm.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(itm)
       Next
       ' The latest expiry is checked first, so the most recently cached match wins.
       For Each itm In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime)

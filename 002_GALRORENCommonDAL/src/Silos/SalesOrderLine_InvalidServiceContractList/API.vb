@@ -38,8 +38,8 @@ Public Class API
 			Dim expiredItem As CacheItem
 			' Expired items are dropped before the search, so no stale result is ever served from
 			' the cache.
-			For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Now)
-				CacheItemList.TryTake(expiredItem)
+			For i As Integer = 1 To CacheItemList.Count
+				If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Now Then CacheItemList.Add(expiredItem)
 			Next
 
 			' Items expiring latest are searched first. A capped item is truncated, so it may be

@@ -54,8 +54,9 @@ Public Class API
 		Try
 
 			''first remove all existing items which have now expired
-			For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 			Next
 
 			''then get newest item of those remaining

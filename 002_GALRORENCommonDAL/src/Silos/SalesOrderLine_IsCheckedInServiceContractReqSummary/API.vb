@@ -36,8 +36,8 @@ Public Class API
 		Try
 			Dim expiredItem As CacheItem
 			' Expired items are removed before any lookup, so they are never reused.
-			For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Now)
-				CacheItemList.TryTake(expiredItem)
+			For i As Integer = 1 To CacheItemList.Count
+				If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Now Then CacheItemList.Add(expiredItem)
 			Next
 
 			For Each cachedItem As CacheItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)

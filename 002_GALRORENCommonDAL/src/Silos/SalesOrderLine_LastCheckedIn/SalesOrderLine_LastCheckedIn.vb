@@ -52,9 +52,9 @@ Public Class API
         Try
 
             'If the cache is out of date, clear these cache items (from all users)
-            For Each instance In (From item In CacheItemList
-                                  Where item.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(instance)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim instance As CacheItem = Nothing
+                If CacheItemList.TryTake(instance) AndAlso instance.ExpiryDateTime > Date.Now Then CacheItemList.Add(instance)
             Next
 
             'Get the latest cache item

@@ -43,8 +43,8 @@ Public Class API
 
             ' lets clear out any expired items from cache
             Dim expiredItem As CacheItem
-            For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(expiredItem)
+            For i As Integer = 1 To CacheItemList.Count
+                If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
             Next
 
             ' sweet, now that i've cleared out all expired items, lets find the first matching item in the list

@@ -105,8 +105,9 @@ Namespace Silos.SalesOrderLine_MoreWorkReq
             Try
 
                 '*** Remove any expired items
-                For Each item In From n In CacheItemList Where n.ExpiryDateTime <= Date.Now
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 '*** Loop thru cache and get matching data.

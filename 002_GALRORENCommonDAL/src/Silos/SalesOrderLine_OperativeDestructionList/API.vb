@@ -45,10 +45,11 @@ Namespace Silos.SalesOrderLine_OperativeDestructionList
 				'Check to see if stale cache items need clearing
 				'-----------------------------
 
-				For Each item In Me.CacheItemList.Where(Function(cacheItem) cacheItem.ExpiryDateTime <= Date.Now)
+				For i As Integer = 1 To CacheItemList.Count
 					' Expired items are removed before the lookup, so an expired item is never
 					' reused.
-					CacheItemList.TryTake(item)
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 				Next
 
 				'-----------------------------

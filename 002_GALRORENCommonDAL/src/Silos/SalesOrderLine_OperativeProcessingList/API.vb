@@ -60,9 +60,9 @@ Namespace Silos.SalesOrderLine_OperativeProcessingList
             Try
 
                 'delete all expired items...
-                For Each item In (From t In CacheItemList Where t.ExpiryDateTime <= Date.Now)
-                    Dim remove = item
-                    CacheItemList.TryTake(remove)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim remove As CacheItem = Nothing
+                    If CacheItemList.TryTake(remove) AndAlso remove.ExpiryDateTime > Date.Now Then CacheItemList.Add(remove)
                 Next
 
                 'get a list of non-expired items, most recently cached first...

@@ -133,8 +133,9 @@ Namespace Silos.SalesOrderLine_OperativeSummarySubTotalList
 
       Try
         'clear expired cache entries
-        For Each item In (From ci In CacheItemList Where ci.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As Framework.CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
         Next
 
         'search for cache match

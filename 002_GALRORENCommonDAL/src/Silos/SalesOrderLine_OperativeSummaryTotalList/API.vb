@@ -55,8 +55,9 @@ Namespace Silos.SalesOrderLine_OperativeSummaryTotalList
             Try
 
                 'Remove expired cache entries
-                For Each expired In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(expired)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expired As CacheItem = Nothing
+                    If CacheItemList.TryTake(expired) AndAlso expired.ExpiryDateTime > Date.Now Then CacheItemList.Add(expired)
                 Next
 
                 'Find any existing/matching cache entry

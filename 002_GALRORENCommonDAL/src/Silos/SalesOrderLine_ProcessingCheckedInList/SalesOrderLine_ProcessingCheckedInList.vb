@@ -58,10 +58,11 @@ Public Class API
 
         Try
             'first remove expired items from the list
-            For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
+            For i As Integer = 1 To CacheItemList.Count
                 ' Expired items (ExpiryDateTime at or before now) are dropped before matching, so
                 ' a stale item is never served.
-                CacheItemList.TryTake(item)
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             'next, find an item in the cache that matches the request...if non found, add a new item to query the database

@@ -67,10 +67,11 @@ Public Class API
             '----------------------------------------------------------------------------------------------
             ' Clear cache of expired items
             '----------------------------------------------------------------------------------------------
-            For Each itm In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
+            For i As Integer = 1 To CacheItemList.Count
                 ' Items whose ExpiryDateTime has passed are taken out before the lookup, so they
                 ' can never be handed back below.
-                CacheItemList.TryTake(itm)
+                Dim itm As CacheItem = Nothing
+                If CacheItemList.TryTake(itm) AndAlso itm.ExpiryDateTime > Date.Now Then CacheItemList.Add(itm)
             Next
 
             '----------------------------------------------------------------------------------------------------------------------

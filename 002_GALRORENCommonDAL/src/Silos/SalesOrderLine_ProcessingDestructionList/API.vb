@@ -69,10 +69,11 @@ Public Class API
             '----------------------------------------------------------------------------------------------
             ' Clear cache of expired items
             '----------------------------------------------------------------------------------------------
-            For Each itm In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
+            For i As Integer = 1 To CacheItemList.Count
                 ' Expired items are removed first, so the reuse rules below only ever see live
                 ' results.
-                CacheItemList.TryTake(itm)
+                Dim itm As CacheItem = Nothing
+                If CacheItemList.TryTake(itm) AndAlso itm.ExpiryDateTime > Date.Now Then CacheItemList.Add(itm)
             Next
 
             '----------------------------------------------------------------------------------------------------------------------

@@ -81,8 +81,9 @@ Namespace Silos.SalesOrderLine_ProcessingForeignAssetDecisionList
 			Dim Msg As String = Nothing
 			APSV.LastActivityDateTime = Date.Now
 			Try
-				For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 				Next
 				' Newest expiry first, so the most recently fetched matching item wins.
 				For Each item In CacheItemList.OrderByDescending(Function(i) i.ExpiryDateTime)

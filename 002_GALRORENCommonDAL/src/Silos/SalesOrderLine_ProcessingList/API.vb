@@ -52,8 +52,9 @@ Public Class API
 
     Try
 
-      For Each item In (From i In CacheItemList Where i.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
       Next
 
       ' Entries with the latest expiry are tried first, and the first match wins.

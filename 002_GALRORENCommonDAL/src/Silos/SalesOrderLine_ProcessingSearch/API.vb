@@ -43,8 +43,9 @@ Public Class API
         Try
 
             ' remove expired items
-            For Each ci In (From item In CacheItemList Where item.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(ci)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim ci As CacheItem = Nothing
+                If CacheItemList.TryTake(ci) AndAlso ci.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(ci)
             Next
 
             ' find the first exact match which can satisfy this request

@@ -58,8 +58,9 @@ Partial Public Class API
 		Try
 
 			'first ensure that we do not have any expired cache items floating around
-			For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= DateTime.Now)
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
 			Next
 
 			'next - if we arent forcing a refresh, then find a potential match from the cache

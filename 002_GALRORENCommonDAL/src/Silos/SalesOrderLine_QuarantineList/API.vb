@@ -51,8 +51,9 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
         Try
             ' Expired entries are removed before the lookup so they cannot be matched.
-            For Each CacheItemToRemove In CacheItemList.Where(Function(item As CacheItem) item.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(CacheItemToRemove)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim CacheItemToRemove As CacheItem = Nothing
+                If CacheItemList.TryTake(CacheItemToRemove) AndAlso CacheItemToRemove.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(CacheItemToRemove)
             Next
 
             ' Newest expiry first, so the latest fetch wins among matches. A truncated entry must

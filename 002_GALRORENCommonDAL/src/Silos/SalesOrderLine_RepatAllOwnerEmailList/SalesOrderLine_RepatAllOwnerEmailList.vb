@@ -44,9 +44,9 @@ Public Class API
 
         Try
             ' Clear any Cache entries that have expired
-            For Each item In From itm In CacheItemList
-                              Where itm.ExpiryDateTime <= DateTime.Now
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
 
             ' With no key to match, the cached item with the latest expiry is reused as it stands.

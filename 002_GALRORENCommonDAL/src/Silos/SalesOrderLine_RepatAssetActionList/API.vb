@@ -45,8 +45,9 @@ Namespace Silos.SalesOrderLine_RepatAssetActionList
             Try
 
                 'Delete any expired items
-                For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= System.DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > System.DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 'Fetch the specific cache item if it exists

@@ -56,8 +56,9 @@ Namespace Silos.SalesOrderLine_RepatAssetDecisionReviewList
 			Try
 
 				'clear any expired items from the cache
-				For Each item As CacheItem In (From ci As CacheItem In CacheItemList Where ci.ExpiryDateTime <= Date.Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 				Next
 
 				'look for a cached version that satisfies the requested query

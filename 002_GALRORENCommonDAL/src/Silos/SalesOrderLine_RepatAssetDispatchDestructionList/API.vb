@@ -41,8 +41,9 @@ Public Class API
 
             ' The expired entries are copied to a list before the loop, so the collection is not
             ' enumerated while items are taken from it.
-            For Each item As CacheItem In (From ci As CacheItem In CacheItemList Where ci.ExpiryDateTime <= Now).ToList()
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Now Then CacheItemList.Add(item)
             Next
 
             ' The entry with the latest expiry is checked first, so the most recent load that

@@ -62,8 +62,9 @@ Namespace Silos.SalesOrderLine_Repatriated_ReportList
             APSV.LastActivityDateTime = DateTime.Now
             Try
                 ' remove timed out queries
-                For Each cacheItemToRemove As CacheItem In CacheItemList.Where(Function(entry) entry.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(cacheItemToRemove)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim cacheItemToRemove As CacheItem = Nothing
+                    If CacheItemList.TryTake(cacheItemToRemove) AndAlso cacheItemToRemove.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(cacheItemToRemove)
                 Next
                 ' check to see if we already cached this data in this session 
                 For Each cachedItem As CacheItem In CacheItemList.OrderByDescending(Function(entry) entry.ExpiryDateTime)

@@ -186,8 +186,9 @@ Public Class API
     Try
 
       ' 3. remove expired cache items before we start
-      For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
       Next
 
       ' 4. now we look for the cache item to use

@@ -87,8 +87,9 @@ Public Class API
                 End If
             End If
 
-            For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Newest expiry first, so when several cached items match, the most recently cached

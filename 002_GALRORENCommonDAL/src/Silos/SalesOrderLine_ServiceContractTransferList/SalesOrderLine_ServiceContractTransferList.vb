@@ -47,8 +47,9 @@ Namespace Silos.SalesOrderLine_ServiceContractTransferList
 			Try
 
 				'cache expiry and deletes for principal cache
-				For Each dependentCache As CacheItem In From cachedItems As CacheItem In Me.CacheItemList Where cachedItems.ExpiryDateTime <= DateTime.Now
-					Me.CacheItemList.TryTake(dependentCache)
+				For i As Integer = 1 To Me.CacheItemList.Count
+					Dim dependentCache As CacheItem = Nothing
+					If Me.CacheItemList.TryTake(dependentCache) AndAlso dependentCache.ExpiryDateTime > DateTime.Now Then Me.CacheItemList.Add(dependentCache)
 				Next
 
 				'is the search already cached?

@@ -65,8 +65,9 @@ Public Class API
 			End If
 
 			'remove expired items from cache
-			For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
 			Next
 
 			'default to max. cache item

@@ -47,8 +47,9 @@ Namespace Silos.SalesOrderLine_Stored_ReportList
 			Try
 
 				'Remove expired items.
-				For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-					Call CacheItemList.TryTake(expiredItem)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim expiredItem As CacheItem = Nothing
+					If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
 				Next
 
 				'Look for latest cached data to return.

@@ -57,10 +57,11 @@ Namespace Silos.SalesOrderLine_Summary_ReportList
 			Try
 
 				'Remove expired items.
-				For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
+				For i As Integer = 1 To CacheItemList.Count
 					' Expired items are removed before the search, so an expired item is never
 					' returned.
-					Call CacheItemList.TryTake(expiredItem)
+					Dim expiredItem As CacheItem = Nothing
+					If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
 				Next
 
 				'Look for latest cached data to return.

@@ -64,8 +64,9 @@ Namespace Silos.SalesOrderLine_TriageAsset_ReportList
             Try
 
                 '1) Remove any expired items
-                For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'First, we order the cacheitems by CacheExpiryDateTime, then try to find any ReportCriteria (optionally also with MaxRows matching that match. If found, use it.

@@ -65,8 +65,9 @@ Public Function [Get](Optional AssetModelID as Integer? = Nothing, Optional Asse
         Try
             
             ' Delete all expired items from CacheItemList before 
-            For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
 
             ' Use items in the cache if they are valid. The latest most recently accessed is used first giving

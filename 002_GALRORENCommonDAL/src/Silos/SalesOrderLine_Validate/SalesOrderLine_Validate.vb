@@ -60,9 +60,9 @@ Namespace Silos.SalesOrderLine_Validate
             Try
 
                 ' Remove aged out items from Cache
-                For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    Dim outItem = expiredItem
-                    CacheItemList.TryTake(outItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim outItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(outItem) AndAlso outItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(outItem)
                 Next
 
                 ' Find the matching cache entry with the latest expiry

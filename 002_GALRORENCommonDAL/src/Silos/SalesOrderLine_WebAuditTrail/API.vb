@@ -55,10 +55,10 @@ Namespace Silos.SalesOrderLine_WebAuditTrail
 
 
                 ' Delete any expired items from cache
-                For Each activeCacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
+                For i As Integer = 1 To CacheItemList.Count
                     ' Expired items are removed first, so the search below can never hand back a
                     ' stale result. An item expiring exactly now counts as expired.
-                    CacheItemList.TryTake(activeCacheItem)
+                    If CacheItemList.TryTake(activeCacheItem) AndAlso activeCacheItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(activeCacheItem)
                 Next
 
                 ' Search cache in reverse time order for match.

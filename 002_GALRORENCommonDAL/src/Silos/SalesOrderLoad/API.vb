@@ -55,10 +55,9 @@ Public Class API
 
 		Try
 			'Any stale cache items that have expired will be removed.
-			Dim expiredItemList = From ci In CacheItemList Where ci.ExpiryDateTime <= Date.Now
-
-			For Each i As CacheItem In expiredItemList
-				CacheItemList.TryTake(i)
+			For n As Integer = 1 To CacheItemList.Count
+				Dim i As CacheItem = Nothing
+				If CacheItemList.TryTake(i) AndAlso i.ExpiryDateTime > Date.Now Then CacheItemList.Add(i)
 			Next
 
 			'Looks for a cache that meets the criteria of MaxRows and SalesOrderLoadID

@@ -39,10 +39,11 @@ Namespace Silos.SalesOrderLoadStatus
             Try
 
                 ' Delete any expired items from cache
-                For Each activeCacheItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
+                For i As Integer = 1 To CacheItemList.Count
                     ' Expired items are removed first, so the search below never returns a stale
                     ' result.
-                    CacheItemList.TryTake(activeCacheItem)
+                    Dim activeCacheItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(activeCacheItem) AndAlso activeCacheItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(activeCacheItem)
                 Next
 
                 ' Search cache in reverse time order for match.

@@ -49,8 +49,9 @@ Namespace Silos.SalesOrderLoad_List
       Try
 
         'Ensure there are no stale cache items
-        For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now())
-          CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now() Then CacheItemList.Add(expiredItem)
         Next
 
         ' Latest expiry first, so the most recently fetched matching item wins.

@@ -44,8 +44,9 @@ Namespace Silos.SalesOrderLoad_Search
       Try
 
         'Purge Expired Cache
-        For Each cache As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(cache)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim cache As CacheItem = Nothing
+          If CacheItemList.TryTake(cache) AndAlso cache.ExpiryDateTime > Date.Now Then CacheItemList.Add(cache)
         Next
 
         'Retrieve Cache in descending order of cache time so we get the newest if at same expiry time i.e. making sure we flush out any webcache items first

@@ -62,8 +62,9 @@ Namespace Silos.SalesOrderStatus
                 ' when the DateTime now is the same or greater than the expiry to ensure that we actually get expiration of cache even when DateTime.Now
                 ' may not be sufficiently granular to record a unique time between the creation of the cache and the calculation of expiry.
 
-                For Each item As CacheItem In (From cached As CacheItem In CacheItemList Where cached.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Use the most recent cache set, if one exists.

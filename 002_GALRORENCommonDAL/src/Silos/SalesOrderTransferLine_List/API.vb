@@ -42,8 +42,9 @@ Namespace Silos.SalesOrderTransferLine_List
             Try
 
                 'REMOVE all expired cache items
-                For Each cacheItem As CacheItem In CacheItemList.Where(Function(i) i.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(cacheItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim cacheItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(cacheItem) AndAlso cacheItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(cacheItem)
                 Next
 
                 ' Latest expiry first, so the most recently fetched match wins.

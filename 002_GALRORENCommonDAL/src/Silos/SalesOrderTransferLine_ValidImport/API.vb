@@ -55,9 +55,9 @@ Namespace Silos.SalesOrderTransferLine_ValidImport
       Try
 
         '' Clear expired cacheItems ''
-        For Each expiredItem As CacheItem In From item In CacheItemList
-                                             Where item.ExpiryDateTime <= DateTime.Now
-          CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
         Next
 
         '' Check for matching data and if so use that ''

@@ -45,8 +45,9 @@ Namespace Silos.SalesOrderType
 
             Try
                 ' housekeeping: remove stale items
-                For Each item In (From cachedItem In Me.CacheItemList Where cachedItem.ExpiryDateTime <= DateTime.Now)
-                    Me.CacheItemList.TryTake(item)
+                For i As Integer = 1 To Me.CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If Me.CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then Me.CacheItemList.Add(item)
                 Next
 
                 ' try to get the data item from the cache

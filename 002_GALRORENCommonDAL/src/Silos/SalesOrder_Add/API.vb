@@ -39,8 +39,9 @@ Namespace Silos.SalesOrder_Add
       Try
 
         'remove any expired items
-        For Each expiredItem In CacheItemList.Where(Function(entry) entry.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
         Next
 
         'fetch a non-expired item in the cache where the params match

@@ -47,8 +47,9 @@ Namespace Silos.SalesOrder_ConsignmentRecipientList
             APSV.LastActivityDateTime = Date.Now
             Try
 
-                For Each item In From item1 In CacheItemList Where item1.ExpiryDateTime <= Now()
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Now() Then CacheItemList.Add(item)
                 Next
 
                 ' Latest expiry first, so when several entries match, the one cached most recently

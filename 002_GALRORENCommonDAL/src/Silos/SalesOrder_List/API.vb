@@ -72,8 +72,9 @@ Public Class API
 		APSV.LastActivityDateTime = DateTime.Now
 		Try
 
-			For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-				CacheItemList.TryTake(expiredItem)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim expiredItem As CacheItem = Nothing
+				If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
 			Next
 
 			' Entries are tried newest expiry first, so the first match is the most recently

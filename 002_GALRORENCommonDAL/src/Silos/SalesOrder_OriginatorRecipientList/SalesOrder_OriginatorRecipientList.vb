@@ -39,11 +39,10 @@ Namespace Silos.SalesOrder_OriginatorRecipientList
         '******************
         '* remove expired items
         '******************
-        Dim GALRORENCacheItemsThatHaveExpired = From item In CacheItemList
-                                           Where item.ExpiryDateTime <= Date.Now
         ' Expired items are removed before the lookup, so an expired entry is never returned.
-        For Each item In GALRORENCacheItemsThatHaveExpired
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
         Next
 
         '******************

@@ -60,8 +60,9 @@ Namespace Silos.SalesOrder_Report
             Try
 
                 ' Expired items are dropped first so the lookup below can never return one.
-                For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Latest expiry first, so with several matches for one sales order the most

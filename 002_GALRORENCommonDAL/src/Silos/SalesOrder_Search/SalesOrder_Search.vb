@@ -54,8 +54,9 @@ Namespace Silos.SalesOrder_Search
             Try
 
                 ' tidy up (remove all expired cache items)
-                For Each item In Me.CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                    Me.CacheItemList.TryTake(item)
+                For i As Integer = 1 To Me.CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If Me.CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(item)
                 Next
 
                 ' search for match based on passed params

@@ -75,9 +75,9 @@ Namespace Silos.ServerEdition
             '============================================================================================
 
             '  First Time run Garbage Collection
-            For Each lRemItem In (From item In CacheItemList _
-                                       Where item.ExpiryDateTime <= DateTime.Now)
-               CacheItemList.TryTake(lRemItem)
+            For i As Integer = 1 To CacheItemList.Count
+               Dim lRemItem As CacheItem = Nothing
+               If CacheItemList.TryTake(lRemItem) AndAlso lRemItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(lRemItem)
             Next
 
             ' Takes the entry with the latest expiry and stops at once; an empty cache leaves

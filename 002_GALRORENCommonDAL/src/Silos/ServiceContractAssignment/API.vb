@@ -78,9 +78,9 @@ Namespace Silos.ServiceContractAssignment
             '============================================================================================
 
             '  First Time run Garbage Collection
-            For Each lRemItem In (From item In CacheItemList _
-                                       Where item.ExpiryDateTime <= DateTime.Now)
-               CacheItemList.TryTake(lRemItem)
+            For i As Integer = 1 To CacheItemList.Count
+               Dim lRemItem As CacheItem = Nothing
+               If CacheItemList.TryTake(lRemItem) AndAlso lRemItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(lRemItem)
             Next
 
             ' Newest expiry first, so the freshest of several matching entries wins.

@@ -63,9 +63,9 @@ Namespace Silos.ServiceContractAssignment_List
 
                 ' Expired items are removed before the search, so they are never reused. An item
                 ' whose expiry equals the current time counts as expired.
-                For Each expiredItem In (From item In CacheItemList
-                                         Where item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(expiredItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expiredItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
                 Next
 
                 ' The latest-expiring items are tried first, so the most recently loaded match

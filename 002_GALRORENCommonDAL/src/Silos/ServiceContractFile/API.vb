@@ -47,8 +47,9 @@ Namespace Silos.ServiceContractFile
 
             Try
                 'Cache ExpiryDateTime set in CacheItem.CacheExpiryMinuites which uses the value retrieved from the DB in CacheItem.SetDBValues
-                For Each item In (From cachedItem In CacheItemList Where cachedItem.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'get most recent from cache, not expired, 

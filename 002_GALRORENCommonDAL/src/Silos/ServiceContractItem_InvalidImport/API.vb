@@ -50,8 +50,9 @@ Partial Public Class API
       'Expiry Check..
 
       'Cached Item Expiry check
-      For Each expiredItem In CacheItemList.Where(Function(item As CacheItem) item.ExpiryDateTime <= DateTime.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
       Next
 
       ' Newest expiry comes first, so the latest fetch for the same contract ID wins; truncated

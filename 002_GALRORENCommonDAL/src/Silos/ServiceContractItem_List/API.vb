@@ -53,8 +53,9 @@ Namespace Silos.ServiceContractItem_List
 			Try
 				' Purge expired cache
 
-				For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= DateTime.Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
 				Next
 
 				For Each item In CacheItemList.OrderByDescending(Function(i) i.ExpiryDateTime)

@@ -50,8 +50,9 @@ Namespace Silos.ServiceContractItem_ValidImport
 			Try
 				' Purge expired cache
 
-				For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= DateTime.Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
 				Next
 
 				' Newest expiry comes first, so when several entries match, the latest load is

@@ -47,8 +47,8 @@ Namespace Silos.ServiceContractModel
 
       Try
         Dim itemToRemove As CacheItem
-        For Each itemToRemove In (From item As DAL.Silos.ServiceContractModel.CacheItem In CacheItemList Where item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(itemToRemove)
+        For i As Integer = 1 To CacheItemList.Count
+          If CacheItemList.TryTake(itemToRemove) AndAlso itemToRemove.ExpiryDateTime > Date.Now Then CacheItemList.Add(itemToRemove)
         Next
 
         'try to retrieve from cache

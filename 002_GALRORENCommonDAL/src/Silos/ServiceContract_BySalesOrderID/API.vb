@@ -38,8 +38,9 @@ Public Class API
 
       'First, remove any expired items from the cache.
       '------------------------------------------------------
-      For Each expiredCachedItem In (From item In CacheItemList Where item.ExpiryDateTime <= DateTime.Now)
-        CacheItemList.TryTake(expiredCachedItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredCachedItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredCachedItem) AndAlso expiredCachedItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredCachedItem)
       Next
 
       'Now search for a Cached Item that matches this request

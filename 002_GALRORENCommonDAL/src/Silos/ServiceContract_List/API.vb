@@ -55,8 +55,9 @@ Namespace Silos.ServiceContract_List
 
 			Try
 				'Purge expired cache entries
-				For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-					CacheItemList.TryTake(expiredItem)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim expiredItem As CacheItem = Nothing
+					If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
 				Next
 
 				'Try find an item in the cache to **start with**

@@ -54,8 +54,9 @@ Namespace Silos.ServiceContract_SimpleList
             Try
                 ' Within Get, this is the only place expiry is checked, and it runs before the
                 ' match loop.
-                For Each item In (From p In CacheItemList Where p.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Newest expiry first, so the most recently fetched entry that fits is the one

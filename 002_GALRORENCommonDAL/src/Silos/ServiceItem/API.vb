@@ -49,9 +49,9 @@ Public Class API
 #Region "Get From Cache"
 
       'remove expired items
-      For Each expiredItem In CacheItemList _
-                        .Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
       Next
 
       'retrieve item from cache

@@ -74,8 +74,8 @@ Public Class API
         Try
             Dim cItem As CacheItem
             ' Entries whose ExpiryDateTime is at or before now are taken out before the search.
-            For Each cItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Now)
-                CacheItemList.TryTake(cItem)
+            For i As Integer = 1 To CacheItemList.Count
+                If CacheItemList.TryTake(cItem) AndAlso cItem.ExpiryDateTime > Now Then CacheItemList.Add(cItem)
             Next
             ' Entries with the latest expiry are checked first, so the first match wins and the
             ' loop stops there.

@@ -42,8 +42,9 @@ Public Class API
 
         Try
 
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             For Each item In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime)

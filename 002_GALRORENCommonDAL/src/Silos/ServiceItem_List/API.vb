@@ -44,9 +44,9 @@ Namespace Silos.ServiceItem_List
 			APSV.LastActivityDateTime = Date.Now
 			Try
 
-				For Each itemCache As CacheItem In (From CachedItem As CacheItem In CacheItemList
-				                                    Where CachedItem.ExpiryDateTime <= Date.Now)
-					CacheItemList.TryTake(itemCache)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim itemCache As CacheItem = Nothing
+					If CacheItemList.TryTake(itemCache) AndAlso itemCache.ExpiryDateTime > Date.Now Then CacheItemList.Add(itemCache)
 				Next
 
 				' Newest expiry first, so the most recently cached match wins.

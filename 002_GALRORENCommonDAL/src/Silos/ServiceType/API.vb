@@ -31,8 +31,9 @@ Public Class API
         APSV.LastActivityDateTime = DateTime.Now
         Try
             ' Expired entries are dropped before the lookup so they are not returned.
-            For Each item In CacheItemList.Where(Function(cacheItem) cacheItem.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
             Next
             ' Entries with the latest expiry are tried first.
             For Each item In CacheItemList.OrderByDescending(Function(cacheItem) cacheItem.ExpiryDateTime)

@@ -39,8 +39,9 @@ Namespace Silos.ServiceType_All
 
       Try
         ' Items whose expiry is now or earlier are dropped first so they are never served.
-        For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) DateTime.Compare(item.ExpiryDateTime, DateTime.Now) <= 0)
-          CacheItemList.TryTake(expiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(expiredItem) AndAlso DateTime.Compare(expiredItem.ExpiryDateTime, DateTime.Now) > 0 Then CacheItemList.Add(expiredItem)
         Next
 
         ' The procedure takes no parameters, so any remaining item answers the request. The one

@@ -33,8 +33,9 @@ Public Class API
 
     Try
       'remove expired items from cache
-      For Each item In (From ci As CacheItem In CacheItemList Where ci.ExpiryDateTime <= DateTime.Now)
-        CacheItemList.TryTake(item)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
       Next
 
       'get current cache item

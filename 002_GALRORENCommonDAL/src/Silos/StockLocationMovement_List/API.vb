@@ -71,8 +71,9 @@ Public Class API
 
 			'-----------------------------------------------------------------------------
 			'clear any expired cache items
-			For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(expiredItem)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim expiredItem As CacheItem = Nothing
+				If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
 			Next
 			'-----------------------------------------------------------------------------
 

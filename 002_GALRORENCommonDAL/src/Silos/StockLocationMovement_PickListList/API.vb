@@ -58,8 +58,9 @@ Public Class API
 		APSV.LastActivityDateTime = DateTime.Now
 		Try
 			' clean expired cache
-			For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
-				CacheItemList.TryTake(item)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim item As CacheItem = Nothing
+				If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
 			Next
 			' Newest expiry first, so the most recently fetched match wins.
 			For Each item In CacheItemList.OrderByDescending(Function(x) x.ExpiryDateTime)

@@ -62,10 +62,11 @@ Public Class API
         Try
 
             ' remove any expired items from cache
-            For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
+            For i As Integer = 1 To CacheItemList.Count
                 ' Expired items are dropped before matching, so the search below can never return
                 ' data past its expiry time.
-                CacheItemList.TryTake(item)
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' if cache contains item for same parameters then use it: otherwise retrieve from the database 

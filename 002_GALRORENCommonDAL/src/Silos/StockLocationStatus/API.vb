@@ -59,10 +59,11 @@ Public Class API
         Try
 
             ' remove any expired items from cache
-            For Each item In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
+            For i As Integer = 1 To CacheItemList.Count
                 ' Expired items are removed before matching, so a match can never be past its
                 ' expiry time.
-                CacheItemList.TryTake(item)
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' if cache contains item for same parameters then use it: otherwise retrieve from the database 

@@ -49,13 +49,9 @@ Namespace Silos.StockLocationType_SimpleList
             Try
 
                 ' Expired items are pruned before the lookup below.
-                For Each item In CacheItemList.
-                    Where(Function(x As CacheItem)
-                              Return x.ExpiryDateTime <= Date.Now
-                          End Function)
-
-                    Dim _CacheItemDelete = item
-                    CacheItemList.TryTake(_CacheItemDelete)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim _CacheItemDelete As CacheItem = Nothing
+                    If CacheItemList.TryTake(_CacheItemDelete) AndAlso _CacheItemDelete.ExpiryDateTime > Date.Now Then CacheItemList.Add(_CacheItemDelete)
                 Next
 
                 ' Only the first item in descending expiry order is taken. If the cache is empty,

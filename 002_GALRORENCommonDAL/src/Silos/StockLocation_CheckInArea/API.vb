@@ -88,10 +88,9 @@ Public Class API
 
             '  Retrieve from cache.
 
-            For Each item In (From galrorenItem In CacheItemList Where galrorenItem.ExpiryDateTime <= Date.Now)
-
-                CacheItemList.TryTake(item)
-
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Newest entries first, so the most recent match wins. Truncated or not, an entry is

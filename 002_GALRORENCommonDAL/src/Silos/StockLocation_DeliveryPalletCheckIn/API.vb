@@ -73,8 +73,9 @@ Namespace Silos.StockLocation_DeliveryPalletCheckIn
                 End If
 
                 ' Flush the cache for any expired items
-                For Each item In (From item1 In CacheItemList Where item1.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Try and locate the item in the cache

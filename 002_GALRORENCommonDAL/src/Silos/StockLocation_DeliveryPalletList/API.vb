@@ -54,12 +54,11 @@ Namespace Silos.StockLocation_DeliveryPalletList
 
             Try 'App APSV.ShowDALHourGlass handler
                 'Delete expired entries
-                For Each dp In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
+                For i As Integer = 1 To CacheItemList.Count
                     ' TryTake takes its argument ByRef and overwrites it with the item it removes,
                     ' so a separate local is passed.
-                    Dim take As CacheItem = dp 'Variable required
-
-                    CacheItemList.TryTake(take)
+                    Dim take As CacheItem = Nothing
+                    If CacheItemList.TryTake(take) AndAlso take.ExpiryDateTime > Date.Now Then CacheItemList.Add(take)
                 Next
 
                 'Search for cached results, using an ordered enumerator 

@@ -51,9 +51,9 @@ Namespace Silos.StockLocation_DispatchLayerList
       Try
 
         ' Remove expired items from cache
-        For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-          Dim deletedItem As CacheItem = expiredItem
-          CacheItemList.TryTake(deletedItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim deletedItem As CacheItem = Nothing
+          If CacheItemList.TryTake(deletedItem) AndAlso deletedItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(deletedItem)
         Next
 
         ' Clone item from cache if exists

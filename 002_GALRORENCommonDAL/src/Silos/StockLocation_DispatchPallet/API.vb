@@ -42,8 +42,9 @@ Namespace Silos.StockLocation_DispatchPallet
 
         'if cache expired clean it from the cache. Leaving it in the cache 
         'will continuously add to the cache if it never gets a 'Get' request. 
-        For Each ExpiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-          CacheItemList.TryTake(ExpiredItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim ExpiredItem As CacheItem = Nothing
+          If CacheItemList.TryTake(ExpiredItem) AndAlso ExpiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(ExpiredItem)
         Next
 
         'determine the reference to use for the item configured for return to the consumer

@@ -61,8 +61,9 @@ Namespace Silos.StockLocation_DispatchPalletIsCompleteOrClosedList
       Try
 
         'Remove expired cache items.
-        For Each item As CacheItem In (From expired As CacheItem In Me.CacheItemList Where expired.ExpiryDateTime <= Date.Now)
-          Me.CacheItemList.TryTake(item)
+        For i As Integer = 1 To Me.CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If Me.CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(item)
         Next
 
         'lets get the latest cache item that matches the criteria.

@@ -70,8 +70,9 @@ Public Function [Get](Optional StockLocationID As Integer? = Nothing, Optional W
 		End If
 	
 		' remove out of date cache items
-		For Each item In (From x In CacheItemList Where x.ExpiryDateTime <= DateTime.Now)
-			CacheItemList.TryTake(item)
+		For i As Integer = 1 To CacheItemList.Count
+			Dim item As CacheItem = Nothing
+			If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
 		Next
 	
 		' attempt to get latest matching cache item

@@ -49,8 +49,9 @@ Public Class API
 		Try	
 		
 		' remove out of date cache items
-		For Each item In (From x In CacheItemList Where x.ExpiryDateTime <= DateTime.Now)
-			CacheItemList.TryTake(item)
+		For i As Integer = 1 To CacheItemList.Count
+			Dim item As CacheItem = Nothing
+			If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
 		Next
 	
 		' attempt to get latest matching cache item

@@ -54,8 +54,9 @@ Namespace Silos.StockLocation_HandlingUnit
 
 				' Expired entries are dropped before the lookup, so an expired entry is not
 				' matched.
-				For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-					CacheItemList.TryTake(expiredItem)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim expiredItem As CacheItem = Nothing
+					If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
 				Next
 
 				' Newest expiry first, so the latest matching entry wins; capped and uncapped

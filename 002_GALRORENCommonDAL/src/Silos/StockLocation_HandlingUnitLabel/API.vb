@@ -49,11 +49,11 @@ Namespace Silos.StockLocation_HandlingUnitLabel
             APSV.LastActivityDateTime = Date.Now
             Try
                 'Housekeeping: make sure all old cache has been cleared down
-                For Each item In (From expired In CacheItemList Where expired.ExpiryDateTime <= Date.Now)
+                For i As Integer = 1 To CacheItemList.Count
                     ' Expired items are removed before the search, so an expired item can never be
                     ' returned.
-                    CacheItemList.TryTake(item)
-
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
                 'add retrieval of correct item from cache
                 For Each match In (From item In CacheItemList Order By item.ExpiryDateTime Descending)

@@ -41,8 +41,9 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
         Try
             If Not CacheItemList Is Nothing Then
-                For Each item In CacheItemList.Where(Function(expired) Date.Compare(expired.ExpiryDateTime, Date.Now) <= 0)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso Date.Compare(item.ExpiryDateTime, Date.Now) > 0 Then CacheItemList.Add(item)
                 Next
                 '   Assign most recent item matching criteria
                 For Each item In CacheItemList.OrderByDescending(Function(cached) cached.ExpiryDateTime)

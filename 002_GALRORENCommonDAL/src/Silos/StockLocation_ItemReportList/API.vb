@@ -51,8 +51,9 @@ Namespace Silos.StockLocation_ItemReportList
 
             Try
 
-                For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 ' Newest expiry first, so the most recently fetched entry that qualifies is

@@ -73,8 +73,9 @@ Optional StockLocationID As Integer? = Nothing, Optional WebUID As Integer? = No
             ' DAL END
 
             ' Remove items which have expired
-            For Each item In CacheItemList.Where(Function(expiredItem) expiredItem.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Have we already loaded an identical call?

@@ -66,8 +66,9 @@ Public Class API
                 strDBUser_CompositeUserName = dbUserSecurityCacheItem.Data.Rows(0).Field(Of String)(DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
             End If
 
-          For Each expiredItem In (From item In CacheItemList Where item.ExpiryDateTime <= DateTime.Now)
-            CacheItemList.TryTake(expiredItem)
+          For i As Integer = 1 To CacheItemList.Count
+            Dim expiredItem As CacheItem = Nothing
+            If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
           Next
 
           ' A capped item lacks rows beyond the cap, so it can only serve the exact same key. An

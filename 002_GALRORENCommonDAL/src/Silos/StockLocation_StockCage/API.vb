@@ -50,8 +50,9 @@ Namespace Silos.StockLocation_StockCage
 			Try
 
 				'Clear caches that have expired
-				For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= Date.Now)
-					CacheItemList.TryTake(item)
+				For i As Integer = 1 To CacheItemList.Count
+					Dim item As CacheItem = Nothing
+					If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 				Next
 
 				'See if the criteria are in the cache

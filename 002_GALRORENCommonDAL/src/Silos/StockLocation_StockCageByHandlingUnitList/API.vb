@@ -48,8 +48,9 @@ Public Class API
 
         Try
 
-          For Each expiredItem In (From item In CacheItemList Where item.ExpiryDateTime <= DateTime.Now)
-            CacheItemList.TryTake(expiredItem)
+          For i As Integer = 1 To CacheItemList.Count
+            Dim expiredItem As CacheItem = Nothing
+            If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(expiredItem)
           Next
 
           ' Newest expiry first, so the most recent matching fetch wins. Capped and uncapped items

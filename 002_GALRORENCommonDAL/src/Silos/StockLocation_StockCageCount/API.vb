@@ -32,9 +32,9 @@ Public Class API
         GALROREN.Common.Helpers.APSV.LastActivityDateTime = Date.Now
 
         Try
-            For Each expiredItem In Me.CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-                Dim retItem As CacheItem = expiredItem
-                Me.CacheItemList.TryTake(retItem)
+            For i As Integer = 1 To Me.CacheItemList.Count
+                Dim retItem As CacheItem = Nothing
+                If Me.CacheItemList.TryTake(retItem) AndAlso retItem.ExpiryDateTime > DateTime.Now Then Me.CacheItemList.Add(retItem)
             Next
             ' Latest expiry first, so when several items match, the most recent fetch is reused.
             For Each existingItem In Me.CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)

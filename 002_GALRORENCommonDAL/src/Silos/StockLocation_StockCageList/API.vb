@@ -46,8 +46,9 @@ Public Class API
 
         Try
             'remove all items whom have expired
-            For Each item As CacheItem In (From expiredItem As CacheItem In CacheItemList Where expiredItem.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
 
             ' Newest expiry first, so the most recent acceptable item wins.

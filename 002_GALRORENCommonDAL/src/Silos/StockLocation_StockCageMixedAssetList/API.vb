@@ -40,8 +40,9 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
             Try
 
                 '- delete expired items
-                For Each item As CacheItem In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 '- loop through cache items which are ordered latest to earliest

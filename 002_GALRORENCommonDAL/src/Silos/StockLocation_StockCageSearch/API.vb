@@ -62,8 +62,9 @@ Namespace Silos.StockLocation_StockCageSearch
                     End If
                 End If
 
-                For Each el In (From item1 In CacheItemList Where item1.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(el)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim el As CacheItem = Nothing
+                    If CacheItemList.TryTake(el) AndAlso el.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(el)
                 Next
 
                 ' Sorting by newest expiry first means the most recently cached match wins. A

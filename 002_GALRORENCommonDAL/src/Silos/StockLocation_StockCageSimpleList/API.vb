@@ -41,8 +41,9 @@ Namespace Silos.StockLocation_StockCageSimpleList
 
             Try
 
-                For Each el In (From item1 In CacheItemList Where item1.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(el)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim el As CacheItem = Nothing
+                    If CacheItemList.TryTake(el) AndAlso el.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(el)
                 Next
 
                 ' A full, untruncated list cached without an ID matches any request, because

@@ -36,8 +36,9 @@ Public Class API
 
         APSV.LastActivityDateTime = DateTime.Now
         Try
-            For Each c In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-                CacheItemList.TryTake(c)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim c As CacheItem = Nothing
+                If CacheItemList.TryTake(c) AndAlso c.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(c)
             Next
 
             ' Newest expiry first, so the most recently loaded match is reused.

@@ -39,8 +39,9 @@ Public Class API
         APSV.LastActivityDateTime = Date.Now
         Try
             'Remove expired cache items
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
             'Get the newest cache item (or newest exact match on multiple pages of the report list) within the configured expiry
             For Each item In CacheItemList.OrderByDescending(Function(ci As CacheItem) ci.ExpiryDateTime)

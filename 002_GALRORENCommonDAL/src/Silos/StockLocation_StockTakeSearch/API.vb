@@ -63,9 +63,10 @@ Public Class API
     Dim usernameText As String = Nothing
     APSV.LastActivityDateTime = Date.Now
     Try
-      For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
+      For i As Integer = 1 To CacheItemList.Count
         'delete all cache records where the expirty datetime has past
-        CacheItemList.TryTake(item)
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
       Next
       ' The latest expiry is tried first, and the first match wins.
       For Each item As CacheItem In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime)

@@ -151,9 +151,9 @@ Public Class API
 			End If
 
 			'remove expired cacheItems (to clear out old data from memory)
-			For Each item In (From x In CacheItemList Where x.ExpiryDateTime <= Date.Now)
-				Dim temp = item
-				CacheItemList.TryTake(temp)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim temp As CacheItem = Nothing
+				If CacheItemList.TryTake(temp) AndAlso temp.ExpiryDateTime > Date.Now Then CacheItemList.Add(temp)
 			Next
 
 			'ensures we get the most recent item placed into cache

@@ -48,9 +48,9 @@ Namespace Silos.StockLocation_Summary
       APSV.LastActivityDateTime = DateTime.Now
       Try
 
-        For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= DateTime.Now)
-          Dim removedItem As CacheItem = expiredItem
-          CacheItemList.TryTake(removedItem)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim removedItem As CacheItem = Nothing
+          If CacheItemList.TryTake(removedItem) AndAlso removedItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(removedItem)
         Next
 
         ' Newest expiry is tried first. A truncated item is reused only on an exact match of all

@@ -36,8 +36,9 @@ Public Class API
 		APSV.LastActivityDateTime = Date.Now
 		Try
 			'Remove any items based on expirydatetime.
-			For Each removeItem In CacheItemList.Where(Function(i) i.ExpiryDateTime <= Date.Now)
-				CacheItemList.TryTake(removeItem)
+			For i As Integer = 1 To CacheItemList.Count
+				Dim removeItem As CacheItem = Nothing
+				If CacheItemList.TryTake(removeItem) AndAlso removeItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(removeItem)
 			Next
 
 			' Reuses the cached item with the latest expiry. If none is left, the new item from

@@ -75,9 +75,10 @@ Namespace Silos.StockTake_Simple
                 End If
 
                 'remove expired cacheitems
-                For Each CacheItem As CacheItem In From item In CacheItemList Where item.ExpiryDateTime <= Date.Now
+                For i As Integer = 1 To CacheItemList.Count
                     ' Expired items are taken out first, so only live data can match below.
-                    CacheItemList.TryTake(CacheItem)
+                    Dim CacheItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(CacheItem) AndAlso CacheItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(CacheItem)
                 Next
 
                 'Get latest non-expired StockTake

@@ -44,8 +44,9 @@ Namespace Silos.StocktakeAssetAudit
             APSV.LastActivityDateTime = DateTime.Now
 
             Try
-                For Each item In CacheItemList.Where(Function(x) x.ExpiryDateTime <= DateTime.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
                 Next
                 ' The items are scanned from the latest expiry down, so the first match is the
                 ' newest one. Both branches take the first match whether or not it was truncated.

@@ -40,9 +40,10 @@ Public Class API
     Try
 
       'First clear any expired Items
-      For Each item In CacheItemList.Where(Function(expiredItem) expiredItem.ExpiryDateTime <= Date.Now)
+      For i As Integer = 1 To CacheItemList.Count
         ' Expired items are removed first so the lookup below can never return one.
-        CacheItemList.TryTake(item)
+        Dim item As CacheItem = Nothing
+        If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
       Next
 
       'Try to obtain a cached result (if it exists)

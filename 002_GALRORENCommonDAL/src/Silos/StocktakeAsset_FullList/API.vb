@@ -47,8 +47,9 @@ Namespace Silos.StocktakeAsset_FullList
 
             Try
 
-                For Each item In CacheItemList.Where(Function(cacheEntry As CacheItem) cacheEntry.ExpiryDateTime <= Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Now Then CacheItemList.Add(item)
                 Next
 
                 ' Latest expiry first, so the newest matching entry wins. An entry that hit the

@@ -68,8 +68,9 @@ Public Class API
             End If
 
             ' Clear Expired Cache for this call
-            For Each item In (From cachedItem In CacheItemList Where cachedItem.ExpiryDateTime <= Now)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Now Then CacheItemList.Add(item)
             Next
 
             ' retrieve item from cache if it exists - if more than one item in cache is suitable, get most recently cached

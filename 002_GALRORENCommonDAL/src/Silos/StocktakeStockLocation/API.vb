@@ -56,8 +56,9 @@ Public Class API
 
             ' Remove all expired cache items...
 
-            For Each expiredItem In Me.CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                Me.CacheItemList.TryTake(expiredItem)
+            For i As Integer = 1 To Me.CacheItemList.Count
+                Dim expiredItem As CacheItem = Nothing
+                If Me.CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(expiredItem)
             Next
 
             ' Get the item from the cache...

@@ -43,8 +43,9 @@ Namespace Silos.StocktakeStockLocation_StockCageList
       Try
         ' HACK: Reduce the cache footprint by removing any cache items that are past their expiration date
         ' NOTE: In reality, we would not do it this way, as there would be a background agent that monitors and flushes the cache periodically rather than here
-        For Each expired As CacheItem In (From item As CacheItem In Me.CacheItemList Where item.ExpiryDateTime <= Date.Now)
-          Me.CacheItemList.TryTake(expired)
+        For i As Integer = 1 To Me.CacheItemList.Count
+          Dim expired As CacheItem = Nothing
+          If Me.CacheItemList.TryTake(expired) AndAlso expired.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(expired)
         Next
 
         ' NOTE: If called while there is mulitple cache items, use the newest one which matches the required ID field

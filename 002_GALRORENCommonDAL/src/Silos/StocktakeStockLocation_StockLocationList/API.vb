@@ -59,9 +59,9 @@ Namespace Silos.StocktakeStockLocation_StockLocationList
             Try
 
                 'expire all cache items that are no longer valid
-                For Each item In From item1 In CacheItemList
-                                 Where item1.ExpiryDateTime <= Date.Now
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'hunt for cache item that is still valid

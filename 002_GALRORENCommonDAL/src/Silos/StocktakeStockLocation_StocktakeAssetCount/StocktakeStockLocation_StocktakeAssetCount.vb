@@ -40,8 +40,9 @@ Public Class API
     Try
       ' An entry whose expiry equals the current time counts as expired, so it is dropped before
       ' the lookup.
-      For Each expiredItem As CacheItem In CacheItemList.Where(Function(item) DateTime.Compare(item.ExpiryDateTime, DateTime.Now) <= 0)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso DateTime.Compare(expiredItem.ExpiryDateTime, DateTime.Now) > 0 Then CacheItemList.Add(expiredItem)
       Next
 
       ' Newest expiry first, so the most recently cached entry for the id wins. Both branches

@@ -36,8 +36,9 @@ Namespace Silos.StocktakeStockLocation_StocktakeItemCount
       ' Updated on every call, including cache hits.
       GALROREN.Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
       Try
-        For Each expired As CacheItem In CacheItemList.Where(Function(item) DateTime.Compare(item.ExpiryDateTime, DateTime.Now) <= 0)
-          CacheItemList.TryTake(expired)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expired As CacheItem = Nothing
+          If CacheItemList.TryTake(expired) AndAlso DateTime.Compare(expired.ExpiryDateTime, DateTime.Now) > 0 Then CacheItemList.Add(expired)
         Next
 
         ' Newest expiry first, so when several entries match the ID, the one stored most recently

@@ -35,8 +35,9 @@ Namespace Silos.StocktakeStockLocation_TempStockCageStockLocationID
       ' Set on every call, whether or not the cache answers it.
       GALROREN.Common.Helpers.APSV.LastActivityDateTime = DateTime.Now
       Try
-        For Each expired As CacheItem In CacheItemList.Where(Function(item) DateTime.Compare(item.ExpiryDateTime, DateTime.Now) <= 0)
-          CacheItemList.TryTake(expired)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim expired As CacheItem = Nothing
+          If CacheItemList.TryTake(expired) AndAlso DateTime.Compare(expired.ExpiryDateTime, DateTime.Now) > 0 Then CacheItemList.Add(expired)
         Next
 
         ' Descending expiry makes the most recently stored matching entry win.

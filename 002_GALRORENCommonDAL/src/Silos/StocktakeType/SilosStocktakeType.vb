@@ -41,8 +41,9 @@ Namespace Silos.StocktakeType
       Try
 
         'Remove all expired results
-        For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= DateTime.Now)
-          CacheItemList.TryTake(item)
+        For i As Integer = 1 To CacheItemList.Count
+          Dim item As CacheItem = Nothing
+          If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(item)
         Next
 
         'Get the latest cacheItem. If we have found a data set for the current parameter list

@@ -36,9 +36,9 @@ Namespace Silos.Stocktake_List
 
 
                 'Expire any visible cacheItems that are out of date.
-                For Each item In CacheItemList _
-                    .Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(item)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim item As CacheItem = Nothing
+                    If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
                 Next
 
                 'Look for a matching cacheItem that has not expired.

@@ -37,10 +37,9 @@ Public Class API
         APSV.LastActivityDateTime = DateTime.Now
         Try
             'handle out of date caches
-            For Each expiredNetworkItem In (From item In CacheItemList
-                                            Where item.ExpiryDateTime <= DateTime.Now)
-                Dim takeItem As CacheItem = expiredNetworkItem
-                CacheItemList.TryTake(takeItem) 'Not doing something with the bool return value
+            For i As Integer = 1 To CacheItemList.Count
+                Dim takeItem As CacheItem = Nothing
+                If CacheItemList.TryTake(takeItem) AndAlso takeItem.ExpiryDateTime > DateTime.Now Then CacheItemList.Add(takeItem)
             Next
 
             ' The entry with the latest expiry is tried first, so the most recently loaded match

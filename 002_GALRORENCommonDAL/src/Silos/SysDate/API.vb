@@ -47,10 +47,11 @@ Namespace Silos.SysDate
             Try
 
                 'remove expired cacheitems
-                For Each CacheItem As CacheItem In From item In CacheItemList Where item.ExpiryDateTime <= Date.Now
+                For i As Integer = 1 To CacheItemList.Count
                     ' Expired items are taken out first, so the lookup below can only return live
                     ' data.
-                    CacheItemList.TryTake(CacheItem)
+                    Dim CacheItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(CacheItem) AndAlso CacheItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(CacheItem)
                 Next
 
                 'Get latest non-expired SysDate

@@ -29,10 +29,11 @@ Public Class API
         ' The Finally hides the busy indicator on every return path, cache hits included.
         Try
             'clear out items which have expired...
-            For Each item In CacheItemList.Where(Function(ci) ci.ExpiryDateTime <= Date.Now)
+            For i As Integer = 1 To CacheItemList.Count
                 ' Expired entries are dropped before the lookup, so a stale row set is never
                 ' reused.
-                Dim removed = CacheItemList.TryTake(item)
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
             Next
             'look for nearest match in cache...
             For Each item In CacheItemList.OrderByDescending(Function(ci) ci.ExpiryDateTime)

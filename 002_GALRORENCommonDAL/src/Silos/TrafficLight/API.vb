@@ -40,11 +40,9 @@ Public Class API
 
 		Try
 
-			For Each expiredItem As CacheItem In (From item In CacheItemList
-							  Where item.ExpiryDateTime <= Date.Now)
-
-				CacheItemList.TryTake(expiredItem)
-
+			For i As Integer = 1 To CacheItemList.Count
+				Dim expiredItem As CacheItem = Nothing
+				If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
 			Next
 
 			' Rebinding currentItem picks the item with the latest expiry. An empty list leaves

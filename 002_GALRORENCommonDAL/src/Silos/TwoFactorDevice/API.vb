@@ -53,10 +53,9 @@ DeviceName
         APSV.LastActivityDateTime = DateTime.Now()
         Try
             ' Remove expired cache.
-            For Each item As CacheItem In CacheItemList.Where(Function(ci)
-                                                                  Return ci.ExpiryDateTime <= DateTime.Now()
-                                                              End Function)
-                CacheItemList.TryTake(item)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim item As CacheItem = Nothing
+                If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > DateTime.Now() Then CacheItemList.Add(item)
             Next
 
             ' Latest expiry first, so the most recently cached match wins.

@@ -110,8 +110,9 @@ Public Class API
       End If
 
       ' remove any expired cache items and find the most recent one
-      For Each cia In From Item In CacheItemList Where Item.ExpiryDateTime <= Date.Now
-        CacheItemList.TryTake(cia)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim cia As CacheItem = Nothing
+        If CacheItemList.TryTake(cia) AndAlso cia.ExpiryDateTime > Date.Now Then CacheItemList.Add(cia)
       Next
       ' Only the item that expires last is reused. If none is left, CI_Cache is still the new
       ' item, and its MasterData is Nothing.

@@ -49,8 +49,9 @@ Namespace Silos.UndoDispatchApproval_InvalidImport
 				Try
 
 					'clear old cache
-					For Each item In CacheItemList.Where(Function(expired) expired.ExpiryDateTime <= Date.Now)
-						CacheItemList.TryTake(item)
+					For i As Integer = 1 To CacheItemList.Count
+						Dim item As CacheItem = Nothing
+						If CacheItemList.TryTake(item) AndAlso item.ExpiryDateTime > Date.Now Then CacheItemList.Add(item)
 					Next
 
 					'now get unexpired cache item

@@ -30,8 +30,9 @@ Public Class API
     APSV.LastActivityDateTime = Date.Now
     Try
 
-      For Each expiredItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-        CacheItemList.TryTake(expiredItem)
+      For i As Integer = 1 To CacheItemList.Count
+        Dim expiredItem As CacheItem = Nothing
+        If CacheItemList.TryTake(expiredItem) AndAlso expiredItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredItem)
       Next
 
       ' Newest expiry first, so the latest matching load wins; Exit For stops at the first match.

@@ -46,8 +46,9 @@ Namespace Silos.VATRate
             Try
 
                 'expire cacheitems that have passed their expiry date
-                For Each expiredCacheItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                    CacheItemList.TryTake(expiredCacheItem)
+                For i As Integer = 1 To CacheItemList.Count
+                    Dim expiredCacheItem As CacheItem = Nothing
+                    If CacheItemList.TryTake(expiredCacheItem) AndAlso expiredCacheItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(expiredCacheItem)
                 Next
 
                 'Look for a non-expired cacheItem in the cache 

@@ -35,9 +35,9 @@ Public Class API
         ' Updated on every call, whether or not the cache is hit.
         GALROREN.Common.Helpers.APSV.LastActivityDateTime = Date.Now
         Try
-            For Each cachedItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                Dim removeItem As CacheItem = cachedItem
-                CacheItemList.TryTake(removeItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim removeItem As CacheItem = Nothing
+                If CacheItemList.TryTake(removeItem) AndAlso removeItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(removeItem)
             Next
 
             ' Picks the entry that expires last. With an empty cache, result is still the new item

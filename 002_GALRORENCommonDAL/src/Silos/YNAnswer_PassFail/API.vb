@@ -35,9 +35,9 @@ Public Class API
         ' Set on every call, cache hit or not.
         GALROREN.Common.Helpers.APSV.LastActivityDateTime = Date.Now
         Try
-            For Each cachedItem In CacheItemList.Where(Function(item) item.ExpiryDateTime <= Date.Now)
-                Dim removeItem As CacheItem = cachedItem
-                CacheItemList.TryTake(removeItem)
+            For i As Integer = 1 To CacheItemList.Count
+                Dim removeItem As CacheItem = Nothing
+                If CacheItemList.TryTake(removeItem) AndAlso removeItem.ExpiryDateTime > Date.Now Then CacheItemList.Add(removeItem)
             Next
 
             ' The entry with the latest expiry is used. When none is cached, result is the fresh
