@@ -15,7 +15,7 @@ Namespace Silos.Address_Copy
 
     Private ReadOnly _appDbCredentials As AppDBCredentials
     ''' <summary>
-    ''' One buffer per instance; every Execute that opens a connection replaces it.
+    ''' One buffer per instance; every Execute replaces it.
     ''' </summary>
     Private _infoMessage As Text.StringBuilder
 
@@ -54,6 +54,9 @@ Namespace Silos.Address_Copy
         Dim comm As New SqlCommand
         Dim procExecStartTicks As Long = Date.Now.Ticks
 
+        ' A new buffer is made before the handler is attached, so messages from this run never
+        ' join an earlier run's.
+        _infoMessage = New Text.StringBuilder
         Try
 
           If Not conn.OpenConn(
@@ -70,9 +73,6 @@ Namespace Silos.Address_Copy
           comm.CommandTimeout = DataLayer.GetQueryTimeout(20259)
           comm.CommandText = result.ProcName
           comm.Parameters.AddRange(params.ToArray)
-          ' A new buffer is made before the handler is attached, so messages from this run never
-          ' join an earlier run's.
-          _infoMessage = New Text.StringBuilder
           ' InfoMessage carries PRINT output and low-severity messages. It is attached before
           ' execution so the procedure's output is caught.
           AddHandler comm.Connection.InfoMessage, AddressOf Proc_InfoMessage

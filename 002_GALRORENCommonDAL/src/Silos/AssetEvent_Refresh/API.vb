@@ -55,6 +55,9 @@ Public Class API
                 Dim sqlComm As New SqlClient.SqlCommand
                 Dim start As Long = Date.Now.Ticks
 
+                ' A new buffer on each call keeps messages from an earlier run out of this
+                ' result.
+                _infoMessage = New StringBuilder
                 Try
                     If Not .OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(.ConnectionError)
@@ -67,9 +70,6 @@ Public Class API
                         .CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(22563))
                         .CommandText = ProcRet.ProcName
                         .Parameters.AddRange(sqlParams.ToArray)
-                        ' A new buffer on each call keeps messages from an earlier run out of this
-                        ' result.
-                        _infoMessage = New StringBuilder
                         ' Attached just before execution so messages the procedure raises while
                         ' running are captured.
                         AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage

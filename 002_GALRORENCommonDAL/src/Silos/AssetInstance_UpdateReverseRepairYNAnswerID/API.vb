@@ -57,6 +57,8 @@ Namespace Silos.AssetInstance_UpdateReverseRepairYNAnswerID
                 Dim cmd As New SqlClient.SqlCommand
                 Dim startTicks = DateTime.Now.Ticks
 
+                ' New buffer per call, so messages from an earlier call are not carried over.
+                _infoMessage = New System.Text.StringBuilder
                 Try
 
                     ' A failed open is thrown here, caught below and recorded in the result rather
@@ -71,9 +73,6 @@ Namespace Silos.AssetInstance_UpdateReverseRepairYNAnswerID
                     cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21949)
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(params.ToArray)
-
-                    ' New buffer per call, so messages from an earlier call are not carried over.
-                    _infoMessage = New System.Text.StringBuilder
 
                     AddHandler cmd.Connection.InfoMessage, New SqlClient.SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)
                     cmd.ExecuteNonQuery()

@@ -53,6 +53,9 @@ Namespace Silos.AssetServiceItem_CodeAndFailureRefresh
                 Dim cmd As New SqlCommand
                 Dim startTime As Long = Date.Now.Ticks
 
+                ' A fresh buffer for each call, so messages from an earlier run never reach
+                ' this result.
+                _infoMessage = New StringBuilder()
                 Try
                     If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(connection.ConnectionError)
@@ -66,9 +69,6 @@ Namespace Silos.AssetServiceItem_CodeAndFailureRefresh
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(Parameters.ToArray)
 
-                    ' A fresh buffer for each call, so messages from an earlier run never reach
-                    ' this result.
-                    _infoMessage = New StringBuilder()
                     ' Server informational messages raised during the procedure are collected into
                     ' procResult.Information.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -46,6 +46,7 @@ Namespace Silos.AssetStatusHistory_Refresh
 
 				Dim localCallPerfTicks As Long = DateTime.Now.Ticks
 
+				_infoMessage = New StringBuilder
 				Try
 					If connection.OpenConn(Me._appDbCredentials.Server, Me._appDbCredentials.Database, Me._appDbCredentials.UserName, Me._appDbCredentials.Password) = False Then Throw New Exception(connection.ConnectionError)
 					comm.Connection = connection.Conn
@@ -53,7 +54,6 @@ Namespace Silos.AssetStatusHistory_Refresh
 					comm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(22299))
 					comm.CommandText = result.ProcName
 					comm.Parameters.AddRange(resultParameters.ToArray)
-					_infoMessage = New StringBuilder
 
 					AddHandler comm.Connection.InfoMessage, New SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)
 

@@ -30,6 +30,8 @@ Public Class API
       Dim conn As New Connection
       Dim cmd As New SqlCommand
       Dim startTicks As Long = Date.Now.Ticks
+      ' A new buffer for each call. Finally hands it to results even when execution throws.
+      _infoMessage = New Text.StringBuilder()
       Try
         If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
           Throw New Exception(conn.ConnectionError)
@@ -42,8 +44,6 @@ Public Class API
         cmd.CommandTimeout = If(OverrideQueryTimeout, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17128)) 'Define the command timeout 
         cmd.CommandText = results.ProcName
         cmd.Parameters.AddRange(Parameters.ToArray)
-        ' A new buffer for each call. Finally hands it to results even when execution throws.
-        _infoMessage = New Text.StringBuilder()
         AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
         cmd.ExecuteNonQuery()
         If Not GALROREN.Common.Helpers.APSV.IsWeb Then

@@ -63,6 +63,9 @@ Namespace Silos.AssetType_MergeDuplicate
                 Dim cmd As New SqlClient.SqlCommand
                 Dim startTime As Long = Date.Now.Ticks
 
+                ' Fresh buffer per call; the handler appends informational messages the server
+                ' sends during execution.
+                _infoMessage = New Text.StringBuilder
                 Try
 
 
@@ -74,9 +77,6 @@ Namespace Silos.AssetType_MergeDuplicate
 
                     cmd.Parameters.AddRange(Params.ToArray)
 
-                    ' Fresh buffer per call; the handler appends informational messages the server
-                    ' sends during execution.
-                    _infoMessage = New Text.StringBuilder
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     cmd.ExecuteNonQuery()

@@ -52,6 +52,9 @@ Namespace Silos.Asset_MergeDuplicateAll
                 Using conn As New Connection
                     Dim com As New SqlCommand
                     Dim startTick = DateTime.Now.Ticks
+                    ' A fresh builder for each call keeps an earlier run's messages out of
+                    ' this result. It must exist before the handler is attached.
+                    _infoMessage = New Text.StringBuilder
                     Try
                         If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                             com.Connection = conn.Conn
@@ -62,10 +65,6 @@ Namespace Silos.Asset_MergeDuplicateAll
                             com.CommandText = r.ProcName
                             com.Parameters.AddRange(params.ToArray)
 
-
-                            ' A fresh builder for each call keeps an earlier run's messages out of
-                            ' this result. It must exist before the handler is attached.
-                            _infoMessage = New Text.StringBuilder
 
                             AddHandler com.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
@@ -82,8 +81,7 @@ Namespace Silos.Asset_MergeDuplicateAll
                     Catch ex As Exception
                         r.Finalise(sessionGuid, startTick, Nothing, ex, Nothing, False)
                     Finally
-                        ' If the connection never opened, this holds the previous call's builder,
-                        ' or Nothing on the first call.
+                        ' If the connection never opened, this is the empty builder made for this call.
                         r.Information = _infoMessage
 
                         If com.Connection IsNot Nothing Then

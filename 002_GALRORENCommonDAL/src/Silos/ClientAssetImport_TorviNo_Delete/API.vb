@@ -47,6 +47,7 @@ Namespace Silos.ClientAssetImport_TorviNo_Delete
 
             Dim functionStart = Date.Now.Ticks
 
+            _infoMessage = New Text.StringBuilder
             Try
                If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbConnection.ConnectionError)
 
@@ -58,7 +59,6 @@ Namespace Silos.ClientAssetImport_TorviNo_Delete
                dbCommand.CommandText = ret.ProcName
                dbCommand.Parameters.AddRange(parms.ToArray)
 
-               _infoMessage = New Text.StringBuilder
                AddHandler dbCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                dbCommand.ExecuteNonQuery()
@@ -75,8 +75,8 @@ Namespace Silos.ClientAssetImport_TorviNo_Delete
             Catch ex As Exception
                ret.Finalise(postParameterPopulateCriteria, functionStart, , ex)
             Finally
-               ' Set on success and failure alike; the builder is only renewed once the connection
-               ' has opened.
+               ' Set on success and failure alike; the builder is renewed before the connection
+               ' opens.
                ret.Information = _infoMessage
 
                ' The handler is removed before the connection closes, so a later call on this

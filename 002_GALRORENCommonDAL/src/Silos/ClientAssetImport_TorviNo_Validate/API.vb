@@ -49,6 +49,7 @@ Public Class API
       Dim sqlCMD As New SqlCommand
       Dim LinqStartTime As Long = Date.Now.Ticks
 
+      _infoMessage = New System.Text.StringBuilder
       Try
 
         If Not dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -64,7 +65,6 @@ Public Class API
         sqlCMD.Parameters.AddRange(Parameters.ToArray)
 
         'Begin Handling Info Msgs
-        _infoMessage = New System.Text.StringBuilder
         ' Attached after the connection opens and before the procedure runs, so its PRINT and
         ' informational messages are collected. It is removed in Finally.
         AddHandler sqlCMD.Connection.InfoMessage, AddressOf Proc_InfoMessage

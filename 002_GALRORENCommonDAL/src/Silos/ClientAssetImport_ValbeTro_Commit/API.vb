@@ -51,6 +51,7 @@ Namespace Silos.ClientAssetImport_ValbeTro_Commit
                 Dim connection As Connection = New Connection()
                 Dim command As SqlCommand = New SqlCommand()
                 Dim startTime As Long = DateTime.Now.Ticks
+                _infoMessage = New Text.StringBuilder()
                 Try
 
                     ' A failed open becomes an exception so it is recorded through the general
@@ -65,7 +66,6 @@ Namespace Silos.ClientAssetImport_ValbeTro_Commit
                     command.CommandTimeout = If(OverrideQueryTimeout Is Nothing, DataLayer.GetQueryTimeout(20294), OverrideQueryTimeout)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray)
-                    _infoMessage = New Text.StringBuilder()
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     command.ExecuteNonQuery()
                     ' Reached only after the procedure succeeds, and skipped when IsWeb is set.

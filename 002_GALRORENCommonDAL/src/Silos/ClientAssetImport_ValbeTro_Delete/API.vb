@@ -50,6 +50,7 @@ Namespace Silos.ClientAssetImport_ValbeTro_Delete
                 Dim connection As Connection = New Connection()
                 Dim command As SqlCommand = New SqlCommand()
                 Dim startTime As Long = DateTime.Now.Ticks
+                _infoMessage = New Text.StringBuilder()
                 Try
 
                     ' A failed open is turned into an exception so the general catch records
@@ -64,8 +65,7 @@ Namespace Silos.ClientAssetImport_ValbeTro_Delete
                     command.CommandTimeout = If(OverrideQueryTimeout Is Nothing, DataLayer.GetQueryTimeout(20341), OverrideQueryTimeout)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray)
-                    _infoMessage = New Text.StringBuilder()
-                    ' Server messages are collected into the builder created just above for this
+                    ' Server messages are collected into the builder created for this
                     ' call.
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     command.ExecuteNonQuery()

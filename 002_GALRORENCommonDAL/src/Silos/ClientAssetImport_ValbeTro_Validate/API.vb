@@ -50,6 +50,7 @@ Namespace Silos.ClientAssetImport_ValbeTro_Validate
                 Dim connection As Connection = New Connection()
                 Dim command As SqlCommand = New SqlCommand()
                 Dim startTime As Long = DateTime.Now.Ticks
+                _infoMessage = New Text.StringBuilder()
                 Try
 
                     ' A failed open is turned into an exception so the general catch records
@@ -65,7 +66,6 @@ Namespace Silos.ClientAssetImport_ValbeTro_Validate
                     command.CommandTimeout = DataLayer.GetQueryTimeout(20295)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray)
-                    _infoMessage = New Text.StringBuilder()
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     command.ExecuteNonQuery()
                     result.Finalise(msgBoxPrompt, startTime, Nothing, Nothing, Nothing, False)

@@ -70,6 +70,8 @@ Namespace Silos.ClientInvoiceLine_CalcAssetStorageWeekRefresh
                 Dim dbConnection As New Connection
                 Dim command As New SqlCommand
                 Dim elapsedTime As Long = DateTime.Now.Ticks
+                ' A new builder each call keeps messages from earlier runs out of this result.
+                _infoMessage = New Text.StringBuilder()
                 Try
                     If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbConnection.ConnectionError)
                     command.Connection = dbConnection.Conn
@@ -80,8 +82,6 @@ Namespace Silos.ClientInvoiceLine_CalcAssetStorageWeekRefresh
                     command.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), APSV.DataLayer.GetQueryTimeout(21672))
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray())
-                    ' A new builder each call keeps messages from earlier runs out of this result.
-                    _infoMessage = New Text.StringBuilder()
                     ' Attached before execution so messages raised during the recalculation are
                     ' captured.
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -58,6 +58,7 @@ Namespace Silos.ClientInvoiceLine_ClientPriceRefresh
 				' Taken before the connection opens, so the reported time includes connecting.
 				Dim queueTicks As Long = DateTime.Now.Ticks
 
+				_infoMessage = New System.Text.StringBuilder
 				Try
 
 					'# open a new db connection for this request
@@ -77,7 +78,6 @@ Namespace Silos.ClientInvoiceLine_ClientPriceRefresh
 					cmd.Parameters.AddRange(parameters.ToArray)
 
 					'# anything PRINTED inside the stored procedure will be caught by this event handler
-					_infoMessage = New System.Text.StringBuilder
 					AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 					'# execute the stored proc

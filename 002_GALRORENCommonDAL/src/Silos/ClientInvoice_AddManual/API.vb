@@ -60,6 +60,7 @@ Public Class API
       ' time.
       Dim ts As Long = DateTime.Now.Ticks
 
+      _infoMessage = New StringBuilder
       Try
 
         If conn.OpenConn(_appDbCredentials.Server,
@@ -77,7 +78,6 @@ Public Class API
         cmd.CommandText = procResult.ProcName
         cmd.Parameters.AddRange(parameters.ToArray)
 
-        _infoMessage = New StringBuilder
         AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
         cmd.ExecuteNonQuery()
 

@@ -88,6 +88,7 @@ Namespace Silos.ClientInvoice_CalcTotals
                 ' Taken before the connection opens, so the recorded duration includes connect
                 ' time.
                 Dim startTicks As Long = Date.Now.Ticks
+                _infoMessage = New StringBuilder()
                 Try
                     If Not con.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(con.ConnectionError)
                     cmd.Connection = con.Conn
@@ -95,7 +96,6 @@ Namespace Silos.ClientInvoice_CalcTotals
                     cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(21837))
                     cmd.CommandText = res.ProcName
                     cmd.Parameters.AddRange(sqlParams.ToArray)
-                    _infoMessage = New StringBuilder()
                     ' Attached before execution so messages raised while the procedure runs are
                     ' collected.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

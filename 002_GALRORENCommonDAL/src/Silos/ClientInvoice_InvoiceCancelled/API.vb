@@ -75,6 +75,9 @@ Namespace Silos.ClientInvoice_InvoiceCancelled
                 ' This holds the start time in ticks, not a duration. One second is 10,000,000
                 ' ticks.
                 Dim elapsedTime As Long = DateTime.Now.Ticks
+                ' Each call starts a new builder so server messages from an earlier run are
+                ' not carried into this result.
+                _infoMessage = New Text.StringBuilder()
                 Try
                     ' The throw lands in the generic Catch below, so a failed open is reported
                     ' through result rather than escaping.
@@ -84,9 +87,6 @@ Namespace Silos.ClientInvoice_InvoiceCancelled
                     command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22244)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray())
-                    ' Each call starts a new builder so server messages from an earlier run are
-                    ' not carried into this result.
-                    _infoMessage = New Text.StringBuilder()
                     ' The handler is attached before execution so informational messages raised
                     ' while the proc runs are collected.
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -44,6 +44,8 @@ Public Class API
             Using conn As New Connection
                 Dim cmdProc As New SqlClient.SqlCommand
                 Dim dtStarted = Date.Now.Ticks
+                ' Reset before each run so the result holds only this call's server messages.
+                _infoMessage = New System.Text.StringBuilder
                 Try
                     If conn.OpenConn(
                         _appDbCredentials.Server,
@@ -58,8 +60,6 @@ Public Class API
                     cmdProc.CommandText = procResult.ProcName
                     cmdProc.Parameters.AddRange(params.ToArray())
 
-                    ' Reset before each run so the result holds only this call's server messages.
-                    _infoMessage = New System.Text.StringBuilder
                     AddHandler cmdProc.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     cmdProc.ExecuteNonQuery()
 

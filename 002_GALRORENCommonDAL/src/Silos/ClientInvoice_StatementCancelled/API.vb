@@ -66,6 +66,9 @@ Public Class API
             Dim crcStartTime As Long = Date.Now.Ticks
 
 
+            ' A fresh builder is created on each call, so an earlier Execute's messages are
+            ' not carried into this result.
+            _infoMessage = New StringBuilder
             Try
                 ' OpenConn signals failure by its return value. Throwing here lets the general
                 ' Catch record it.
@@ -81,9 +84,6 @@ Public Class API
                 cmd.Parameters.AddRange(params.ToArray)
 
 
-                ' A fresh builder is created on each call, so an earlier Execute's messages are
-                ' not carried into this result.
-                _infoMessage = New StringBuilder
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 cmd.ExecuteNonQuery()
 

@@ -65,6 +65,9 @@ Public Class API
             Dim crcStartTime As Long = Date.Now.Ticks
 
 
+            ' A new builder is created for each call, so server messages from a previous run
+            ' are not mixed in.
+            _infoMessage = New StringBuilder
             Try
                 ' A failed open is turned into an Exception so the general Catch records it on the
                 ' result.
@@ -80,9 +83,6 @@ Public Class API
                 cmd.Parameters.AddRange(params.ToArray)
 
 
-                ' A new builder is created for each call, so server messages from a previous run
-                ' are not mixed in.
-                _infoMessage = New StringBuilder
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 cmd.ExecuteNonQuery()
 

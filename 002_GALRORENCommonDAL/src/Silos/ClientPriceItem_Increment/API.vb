@@ -62,6 +62,9 @@ Namespace Silos.ClientPriceItem_Increment
         Dim conn As New Connection
         Dim cmd As New SqlCommand
         Dim startTicks As Long = Date.Now.Ticks
+        ' A new buffer on each call keeps server messages from an earlier run out of this
+        ' result.
+        _infoMessage = New Text.StringBuilder
         Try
           Dim success As Boolean = conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password)
           If Not success Then
@@ -73,9 +76,6 @@ Namespace Silos.ClientPriceItem_Increment
           cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21651)
           cmd.CommandText = Execute.ProcName
           cmd.Parameters.AddRange(sqlParams.ToArray)
-          ' A new buffer on each call keeps server messages from an earlier run out of this
-          ' result.
-          _infoMessage = New Text.StringBuilder
           AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
           cmd.ExecuteNonQuery()
           ' CType on DBNull would throw, so a null count becomes Nothing.

@@ -51,6 +51,9 @@ Namespace Silos.ClientSIMIMEIImport_Delete
                 ' The clock starts before OpenConn, so the elapsed time includes connecting.
                 Dim procStartTicks As Long = Date.Now().Ticks
 
+                ' The builder is replaced on every call but stored per instance, so do not run
+                ' two Execute calls at once on one instance.
+                _infoMessage = New Text.StringBuilder
                 Try
                     'Open the Application Database Connection
                     If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -66,9 +69,6 @@ Namespace Silos.ClientSIMIMEIImport_Delete
 
                     cmd.Parameters.AddRange(procParams.ToArray)
 
-                    ' The builder is replaced on every call but stored per instance, so do not run
-                    ' two Execute calls at once on one instance.
-                    _infoMessage = New Text.StringBuilder
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     cmd.ExecuteNonQuery()

@@ -55,6 +55,9 @@ Namespace Silos.ClientSIMIMEIImport_DeleteInvalid
                 ' time.
                 Dim procStartTicks As Long = Date.Now().Ticks
 
+                ' This builder is a field shared by every call on this instance, so run only
+                ' one Execute at a time per instance.
+                _infoMessage = New Text.StringBuilder
                 Try
                     'Open the Application Database Connection
                     If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -70,9 +73,6 @@ Namespace Silos.ClientSIMIMEIImport_DeleteInvalid
 
                     cmd.Parameters.AddRange(procParams.ToArray)
 
-                    ' This builder is a field shared by every call on this instance, so run only
-                    ' one Execute at a time per instance.
-                    _infoMessage = New Text.StringBuilder
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     cmd.ExecuteNonQuery()

@@ -50,6 +50,9 @@ Namespace Silos.ClientSIMIMEIImport_Validate
                 ' Started before connecting, so timing covers the open as well as the procedure.
                 Dim procStartTicks As Long = Date.Now().Ticks
 
+                ' This field is shared across calls on this instance, so one Execute at a time
+                ' per instance.
+                _infoMessage = New Text.StringBuilder
                 Try
                     'Open the Application Database Connection
                     If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -65,9 +68,6 @@ Namespace Silos.ClientSIMIMEIImport_Validate
 
                     cmd.Parameters.AddRange(procParams.ToArray)
 
-                    ' This field is shared across calls on this instance, so one Execute at a time
-                    ' per instance.
-                    _infoMessage = New Text.StringBuilder
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     cmd.ExecuteNonQuery()

@@ -54,6 +54,7 @@ Public Class API
 			Dim cmd As New SqlCommand
 			Dim timeOfCall As Long = System.DateTime.Now.Ticks
 
+			_infoMessage = New StringBuilder()
 			Try
 				If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 					Throw New Exception(conn.ConnectionError)
@@ -66,7 +67,6 @@ Public Class API
 				cmd.Parameters.AddRange(sqlParameters.ToArray())
 
 				' Handle Messages
-				_infoMessage = New StringBuilder()
 				' InfoMessage carries the procedure's PRINT and low-severity RAISERROR output.
 				' Attaching before execution catches all of it.
 				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -62,6 +62,9 @@ Namespace Silos.ClientTypeItem_IsSelected
                 ' Timing starts before the connection opens, so connect time is counted.
                 Dim startTickCount = Date.Now.Ticks
 
+                ' Reset per call and hooked up before executing, so every server message from
+                ' this run is captured.
+                _infoMessage = New StringBuilder()
                 Try
 
                     If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -74,9 +77,6 @@ Namespace Silos.ClientTypeItem_IsSelected
                     sqlCommand.CommandText = result.ProcName
                     sqlCommand.Parameters.AddRange(parameters.ToArray())
 
-                    ' Reset per call and hooked up before executing, so every server message from
-                    ' this run is captured.
-                    _infoMessage = New StringBuilder()
                     AddHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     sqlCommand.ExecuteNonQuery()

@@ -61,6 +61,9 @@ Public Class API
 
             Dim startedTicks As Long = DateTime.Now.Ticks
 
+            ' A new builder is created before the handler is attached, so only this call's
+            ' messages are collected.
+            _infoMessage = New Text.StringBuilder
             Try
 
                 If Not dbLayer.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbLayer.ConnectionError)
@@ -70,9 +73,6 @@ Public Class API
                 procCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19335)
                 procCmd.CommandText = result.ProcName
                 procCmd.Parameters.AddRange(SQLParams.ToArray)
-                ' A new builder is created before the handler is attached, so only this call's
-                ' messages are collected.
-                _infoMessage = New Text.StringBuilder
                 AddHandler procCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 procCmd.ExecuteNonQuery()
 

@@ -56,6 +56,9 @@ Public Class API
 			' This holds DateTime ticks (100 ns units) taken before the connection opens, so the
 			' timing passed to Finalise includes connection time.
 			Dim msStart As Long = DateTime.Now.Ticks
+			' A fresh builder is created for each call before the handler is attached, so
+			' messages from earlier calls are not carried over.
+			_infoMessage = New StringBuilder
 			Try
 				' Throwing here sends the open failure to the general Catch, so it is reported
 				' through ProcResult like any other error.
@@ -66,9 +69,6 @@ Public Class API
 				cmd.CommandText = ret.ProcName
 				cmd.Parameters.AddRange(params.ToArray())
 
-				' A fresh builder is created for each call before the handler is attached, so
-				' messages from earlier calls are not carried over.
-				_infoMessage = New StringBuilder
 				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 				cmd.ExecuteNonQuery()

@@ -46,6 +46,9 @@ Namespace Silos.Config_AssetEventToDateTime
                 Dim cmd As New SqlCommand
                 Dim startTicks As Long = Date.Now.Ticks
 
+                ' This is reset on each call before the connection opens. If opening fails,
+                ' the Finally block stores this empty builder.
+                _infoMessage = New StringBuilder()
                 Try
 
                     If Not cnl.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -57,10 +60,6 @@ Namespace Silos.Config_AssetEventToDateTime
                     cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22593)
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(sqlParameters.ToArray)
-                    ' This is reset on each call before the handler is attached. If opening fails,
-                    ' this line is never reached and the Finally block stores the previous
-                    ' builder.
-                    _infoMessage = New StringBuilder()
 
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 

@@ -71,6 +71,9 @@ Namespace Silos.Config_AzureLevelElevatedDateTime
                 Dim sqlComm As New SqlCommand
                 Dim startTicks As Long = Date.Now().Ticks
 
+                ' A fresh builder each call keeps an earlier run's server messages out of this
+                ' result.
+                _infoMessage = New StringBuilder
                 Try
                     'Open a Connection
                     If Not dal.OpenConn(_appDbCredentials.Server,
@@ -84,9 +87,6 @@ Namespace Silos.Config_AzureLevelElevatedDateTime
                     sqlComm.CommandText = proc.ProcName
                     sqlComm.Parameters.AddRange(args.ToArray())
 
-                    ' A fresh builder each call keeps an earlier run's server messages out of this
-                    ' result.
-                    _infoMessage = New StringBuilder
                     AddHandler sqlComm.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     'Run the proc

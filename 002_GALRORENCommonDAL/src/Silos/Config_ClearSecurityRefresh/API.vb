@@ -47,6 +47,8 @@ Namespace Silos.Config_ClearSecurityRefresh
                 ' Taken before the connection opens, so the recorded timing includes connecting.
                 Dim start = DateTime.Now.Ticks
 
+                ' A new builder per run keeps an earlier run's messages out of this result.
+                _infoMessage = New Text.StringBuilder()
                 Try
                     If Not Conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(Conn.ConnectionError)
@@ -58,8 +60,6 @@ Namespace Silos.Config_ClearSecurityRefresh
                     sqlCmd.CommandText = result.ProcName
                     sqlCmd.Parameters.AddRange(sqlParams.ToArray)
 
-                    ' A new builder per run keeps an earlier run's messages out of this result.
-                    _infoMessage = New Text.StringBuilder()
                     ' Attached before execution so server messages printed by the procedure are
                     ' captured.
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

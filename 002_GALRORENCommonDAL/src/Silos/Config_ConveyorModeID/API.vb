@@ -76,6 +76,9 @@ Namespace Silos.Config_ConveyorModeID
                 ' Taken before the connection opens, so the recorded time includes connecting.
                 Dim tStart As Long = Date.Now.Ticks
 
+                ' A fresh builder for each call keeps server messages from earlier runs
+                ' out of this result.
+                _infoMessage = New Text.StringBuilder()
                 Try
                     With cmd
 
@@ -94,9 +97,6 @@ Namespace Silos.Config_ConveyorModeID
                         .CommandText = p.ProcName
                         .Parameters.AddRange(sParams.ToArray)
 
-                        ' A fresh builder for each call keeps server messages from earlier runs
-                        ' out of this result.
-                        _infoMessage = New Text.StringBuilder()
                         AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                         .ExecuteNonQuery()

@@ -40,6 +40,9 @@ Namespace Silos.Config_IsSecurityRefresh
                 Dim Conn As New Connection
                 Dim Cmd As New SqlClient.SqlCommand
                 Dim ConnCacheItemID As Long = Date.Now.Ticks
+                ' A new builder on each call keeps messages from a previous run out of this
+                ' result.
+                _infoMessage = New Text.StringBuilder
                 Try
                     If Not Conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(Conn.ConnectionError)
                     Cmd.Connection = Conn.Conn
@@ -47,9 +50,6 @@ Namespace Silos.Config_IsSecurityRefresh
                     Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21278)
                     Cmd.CommandText = [Return].ProcName
                     Cmd.Parameters.AddRange(SQLParameters.ToArray)
-                    ' A new builder on each call keeps messages from a previous run out of this
-                    ' result.
-                    _infoMessage = New Text.StringBuilder
                     ' The handler must be attached before the procedure runs so that low-severity
                     ' server messages and PRINT output are captured.
                     AddHandler Cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -49,6 +49,7 @@ Public Class API
             Dim cmd As Microsoft.Data.SqlClient.SqlCommand = New Microsoft.Data.SqlClient.SqlCommand
             ' Timing starts before the connection opens, so the elapsed time includes connecting.
             Dim start As Int64 = DateTime.Now.Ticks
+            _infoMessage = New Text.StringBuilder
             Try
                 'Open connection
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -65,7 +66,6 @@ Public Class API
                 cmd.Parameters.AddRange(args.ToArray)
 
                 'Attach an InfoMessageEvent Listener to the connection
-                _infoMessage = New Text.StringBuilder
                 ' The handler is attached before the command runs so that server messages raised
                 ' during the call land in the fresh builder.
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

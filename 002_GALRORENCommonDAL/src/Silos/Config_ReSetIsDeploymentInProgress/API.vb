@@ -40,6 +40,9 @@ Namespace Silos.Config_ReSetIsDeploymentInProgress
                 Dim command As New SqlCommand
                 ' Taken before the connection opens, so the timing includes connecting.
                 Dim startTicks As Long = Date.Now.Ticks
+                ' A new builder for each run, made before the handler is attached, so
+                ' Information holds only this run's server messages.
+                _infoMessage = New StringBuilder
                 Try
                     If Not c.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(c.ConnectionError)
                     command.Connection = c.Conn
@@ -47,9 +50,6 @@ Namespace Silos.Config_ReSetIsDeploymentInProgress
                     command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16108)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray)
-                    ' A new builder for each run, made before the handler is attached, so
-                    ' Information holds only this run's server messages.
-                    _infoMessage = New StringBuilder
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     command.ExecuteNonQuery()
 

@@ -62,6 +62,9 @@ Namespace Silos.Config_ReSetIsFullValbeTroClientAssetImport
                 Dim SQLCmd As New SqlClient.SqlCommand
                 Dim ProcTicks As Long = Date.Now.Ticks
 
+                ' Started fresh before the handler is attached, so Information holds only this
+                ' run's server messages.
+                _infoMessage = New System.Text.StringBuilder
                 Try
                     If Not SQLConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         ' Caught below and recorded as a general exception in the result.
@@ -76,9 +79,6 @@ Namespace Silos.Config_ReSetIsFullValbeTroClientAssetImport
                     SQLCmd.CommandText = procResult.ProcName
                     SQLCmd.Parameters.AddRange(SprocParameters.ToArray)
 
-                    ' Started fresh before the handler is attached, so Information holds only this
-                    ' run's server messages.
-                    _infoMessage = New System.Text.StringBuilder
                     AddHandler SQLCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     SQLCmd.ExecuteNonQuery()

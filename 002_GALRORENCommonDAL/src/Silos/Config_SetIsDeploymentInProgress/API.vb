@@ -51,6 +51,7 @@ Namespace Silos.Config_SetIsDeploymentInProgress
                 Dim _con As New Framework.Connection
                 Dim _cmd As New SqlCommand
                 Dim startTicks As Long = Date.Now.Ticks
+                _infoMessage = New StringBuilder
                 Try
 
                     ' A failed open is turned into an exception so the catch below records it in
@@ -64,7 +65,6 @@ Namespace Silos.Config_SetIsDeploymentInProgress
 
                     _cmd.Parameters.AddRange(parameters.ToArray)
 
-                    _infoMessage = New StringBuilder
                     AddHandler _cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     _cmd.ExecuteNonQuery()

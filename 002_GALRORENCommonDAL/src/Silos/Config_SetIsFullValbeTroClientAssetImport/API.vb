@@ -59,6 +59,9 @@ Namespace Silos.Config_SetIsFullValbeTroClientAssetImport
                     ' Ticks are taken before the open, so the elapsed time includes opening the
                     ' connection.
                     Dim startTime As Long = Date.Now.Ticks
+                    ' A fresh builder per run, set before the handler is attached, so only
+                    ' this run's messages are collected.
+                    _infoMessage = New StringBuilder
                     Try
                         ''---------------------------------------------------------------------------------
                         'Open conn, throw exception if failure
@@ -74,9 +77,6 @@ Namespace Silos.Config_SetIsFullValbeTroClientAssetImport
                         cmd.CommandText = proc.ProcName
                         cmd.Parameters.AddRange(params.ToArray)
 
-                        ' A fresh builder per run, set before the handler is attached, so only
-                        ' this run's messages are collected.
-                        _infoMessage = New StringBuilder
                         AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                         ''---------------------------------------------------------------------------------

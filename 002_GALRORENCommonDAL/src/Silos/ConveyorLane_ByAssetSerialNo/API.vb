@@ -91,6 +91,9 @@ Public Class API
 			Dim oCommand As New SqlCommand
 			Dim ProcStartTicks As Long = Date.Now.Ticks
 
+			' A fresh buffer per call collects the informational messages the procedure
+			' raises.
+			_infoMessage = New StringBuilder
 			Try
 
 				If Not oConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -104,9 +107,6 @@ Public Class API
 				oCommand.Parameters.AddRange(params.ToArray)
 
 
-				' A fresh buffer per call collects the informational messages the procedure
-				' raises.
-				_infoMessage = New StringBuilder
 				AddHandler oCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 				oCommand.ExecuteNonQuery()

@@ -59,6 +59,7 @@ Namespace Silos.ConveyorOutput_Refresh
 				Dim conn As New Connection
 				Dim cmd As New SqlClient.SqlCommand
 				Dim beginDateTicks As Long = Now.Ticks
+				_infoMessage = New Text.StringBuilder
 				Try
 					If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 						Throw New Exception(conn.ConnectionError)
@@ -71,7 +72,6 @@ Namespace Silos.ConveyorOutput_Refresh
 						cmd.CommandText = Execute.ProcName
 						cmd.Parameters.AddRange(parameters.ToArray())
 
-						_infoMessage = New Text.StringBuilder
 						' Server messages raised during execution, such as PRINT output, are
 						' appended to _infoMessage and returned in Information.
 						AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -47,6 +47,10 @@ Namespace Silos.DBScheduleJob_ClearBlockedUntilDateTime
                 Dim DBAccess As New Framework.Connection
                 Dim DBProcCmd As New SqlClient.SqlCommand
                 Dim _startTicks = DateTime.Now.Ticks
+                ' Reset on each call before the handler is attached, so Information holds only
+                ' this run's server messages. The field is shared by every call on this
+                ' instance.
+                _infoMessage = New Text.StringBuilder
                 Try
                     If Not DBAccess.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(DBAccess.ConnectionError)
@@ -56,10 +60,6 @@ Namespace Silos.DBScheduleJob_ClearBlockedUntilDateTime
                     DBProcCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20880)
                     DBProcCmd.CommandText = _result.ProcName
                     DBProcCmd.Parameters.AddRange(_parameters.ToArray)
-                    ' Reset on each call before the handler is attached, so Information holds only
-                    ' this run's server messages. The field is shared by every call on this
-                    ' instance.
-                    _infoMessage = New Text.StringBuilder
                     AddHandler DBProcCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     DBProcCmd.ExecuteNonQuery()
                     _result.Finalise(_procError, _startTicks, Nothing, Nothing, Nothing, False)

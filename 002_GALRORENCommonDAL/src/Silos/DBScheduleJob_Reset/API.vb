@@ -50,6 +50,9 @@ Public Class API
             Dim sqlCommand As New SqlClient.SqlCommand
             Dim processStopWatchStart As Long = Date.Now.Ticks
 
+            ' A new builder each call, so messages from an earlier call are not returned
+            ' again.
+            _infoMessage = New System.Text.StringBuilder
             Try
 
                 If Not sqlConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -65,9 +68,6 @@ Public Class API
                 ' SP PARAMS 1-N
                 sqlCommand.Parameters.AddRange(parameters.ToArray)
 
-                ' A new builder each call, so messages from an earlier call are not returned
-                ' again.
-                _infoMessage = New System.Text.StringBuilder
                 ' InfoMessage receives the server's informational output, such as PRINT text,
                 ' while the procedure runs.
                 AddHandler sqlCommand.Connection.InfoMessage, New SqlClient.SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)

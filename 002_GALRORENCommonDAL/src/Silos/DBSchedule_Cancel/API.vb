@@ -48,6 +48,7 @@ Public Class API
             Dim oSQLCmd As New SqlCommand
             ' Ticks are 100 ns units. Finalise uses this start value to time the call.
             Dim startTime As Long = DateTime.Now.Ticks
+            _infoMessage = New StringBuilder
             Try
                 ' A failed open becomes an exception so it is reported through the same Finalise
                 ' path as any other error.
@@ -59,7 +60,6 @@ Public Class API
                 oSQLCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16110)
                 oSQLCmd.CommandText = oProcResult.ProcName
                 oSQLCmd.Parameters.AddRange(ParameterList.ToArray)
-                _infoMessage = New StringBuilder
                 ' The handler is attached before the procedure runs so its PRINT/info messages are
                 ' collected into _infoMessage.
                 AddHandler oSQLCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

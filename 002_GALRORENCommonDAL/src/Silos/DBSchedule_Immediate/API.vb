@@ -48,6 +48,7 @@ Public Class API
             Dim oSQLCmd As New SqlCommand
             ' The start time in 100 ns ticks, which Finalise uses for the elapsed time.
             Dim startTime As Long = DateTime.Now.Ticks
+            _infoMessage = New StringBuilder
             Try
                 ' Converting a failed open into an exception routes it through the shared Finalise
                 ' error handling.
@@ -59,7 +60,6 @@ Public Class API
                 oSQLCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16111)
                 oSQLCmd.CommandText = oProcResult.ProcName
                 oSQLCmd.Parameters.AddRange(ParameterList.ToArray)
-                _infoMessage = New StringBuilder
                 ' Attached before ExecuteNonQuery so info messages raised by the procedure are
                 ' captured.
                 AddHandler oSQLCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

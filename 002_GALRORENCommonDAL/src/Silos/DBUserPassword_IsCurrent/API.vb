@@ -51,6 +51,8 @@ Public Class API
 
       Dim start As Long = DateTime.Now.Ticks
 
+      ' A fresh builder on each call keeps messages from earlier runs out of this result.
+      _infoMessage = New System.Text.StringBuilder
       Try
 
         If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -63,9 +65,6 @@ Public Class API
         SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21358)
         SQLCommand.CommandText = result.ProcName
         SQLCommand.Parameters.AddRange(SQLParameters.ToArray)
-
-        ' A fresh builder on each call keeps messages from earlier runs out of this result.
-        _infoMessage = New System.Text.StringBuilder
 
         ' Attached before execution so server messages raised by the procedure are captured; it is
         ' detached in the Finally block.

@@ -45,6 +45,9 @@ Public Class API
             Dim conn As New Framework.Connection
             Dim comm As New SqlClient.SqlCommand
             cacheSW = Date.Now.Ticks
+            ' A fresh builder per call keeps server messages from an earlier run out of this
+            ' result.
+            _infoMessage = New Text.StringBuilder
             Try
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     Throw New Exception(conn.ConnectionError)
@@ -55,9 +58,6 @@ Public Class API
                 comm.CommandText = r.ProcName
                 comm.Parameters.AddRange(args.ToArray)
 
-                ' A fresh builder per call keeps server messages from an earlier run out of this
-                ' result.
-                _infoMessage = New Text.StringBuilder
                 ' The handler is attached before the command runs so every server info message is
                 ' captured, and it is detached in Finally.
                 AddHandler comm.Connection.InfoMessage, AddressOf Proc_InfoMessage

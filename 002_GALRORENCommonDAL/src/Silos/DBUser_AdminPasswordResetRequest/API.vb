@@ -74,6 +74,7 @@ Public Class API
             ' connecting.
             Dim ExecutionStart As Long = DateTime.Now.Ticks
 
+            _infoMessage = New StringBuilder
             Try
                 ' A failed open becomes an Exception, which the general Catch below records.
                 If Not (oConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password)) Then Throw New Exception(oConn.ConnectionError)
@@ -86,7 +87,6 @@ Public Class API
                 oCmd.CommandText = ReturnObject.ProcName
                 oCmd.Parameters.AddRange(ProcParams.ToArray())
 
-                _infoMessage = New StringBuilder
                 ' The handler is attached before execution so that server messages raised during
                 ' the call are collected.
                 AddHandler oCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

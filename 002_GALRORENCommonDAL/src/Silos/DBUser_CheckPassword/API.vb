@@ -109,6 +109,9 @@ Namespace Silos.DBUser_CheckPassword
                 Dim DBConnection As New DAL.Framework.Connection
                 Dim SqlCmd As New SqlClient.SqlCommand
                 Dim QueryStartTime As Long = DateTime.Now.Ticks
+                ' A new builder per call keeps messages from an earlier call out of this
+                ' result.
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     If Not DBConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -122,9 +125,6 @@ Namespace Silos.DBUser_CheckPassword
 
                     SqlCmd.Parameters.AddRange(SQLParameters.ToArray)
 
-                    ' A new builder per call keeps messages from an earlier call out of this
-                    ' result.
-                    _infoMessage = New Text.StringBuilder
                     ' Attached before ExecuteNonQuery so server messages raised during the
                     ' procedure are captured, and removed in Finally.
                     AddHandler SqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

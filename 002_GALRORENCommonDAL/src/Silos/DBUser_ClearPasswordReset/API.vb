@@ -48,6 +48,8 @@ Namespace Silos.DBUser_ClearPasswordReset
 				Dim cmd As New SqlCommand
 				' Started before the connection opens, so the recorded time includes connecting.
 				Dim startTicks As Long = DateTime.Now.Ticks 'Start the timer, just for the info of it.
+				' Refresh the info messages
+				_infoMessage = New StringBuilder
 				Try
 					' Open a connection
 					If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -62,8 +64,6 @@ Namespace Silos.DBUser_ClearPasswordReset
 					cmd.CommandText = proc.ProcName
 					cmd.Parameters.AddRange(params.ToArray)
 #Region "Info Messages"
-					' Refresh the info messages
-					_infoMessage = New StringBuilder
 					' And subscribe to info messages
 					AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 #End Region

@@ -42,6 +42,7 @@ Public Class API
             Dim dbConnection As New Connection
             Dim sqlCmd As New SqlCommand
             Dim tmrStart As Long = Date.Now.Ticks
+            _infoMessage = New Text.StringBuilder
             Try
                 If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbConnection.ConnectionError)
 
@@ -53,7 +54,6 @@ Public Class API
                 sqlCmd.CommandText = procRes.ProcName
                 sqlCmd.Parameters.AddRange(sqlParameters.ToArray)
 
-                _infoMessage = New Text.StringBuilder
                 ' Attached before ExecuteNonQuery so messages the server sends during the run are
                 ' collected.
                 AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -51,6 +51,7 @@ Public Class API
             Dim cmd As New SqlCommand
             ' Captured before the connection opens, so the elapsed time includes connecting.
             Dim startTicks As Int64 = DateTime.Now.Ticks
+            _infoMessage = New Text.StringBuilder
             Try
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     ' Turns a failed open into an exception so the general handler below finalises
@@ -62,7 +63,6 @@ Public Class API
                 cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18247)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
-                _infoMessage = New Text.StringBuilder
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 cmd.ExecuteNonQuery()
                 ' Runs only after the procedure succeeds and only outside the web host.

@@ -56,6 +56,9 @@ Public Class API
 			Dim cmd As New SqlCommand
 			Dim timer As Long = Date.Now.Ticks
 
+			' Must exist before the handler is attached, since Proc_InfoMessage appends to
+			' it.
+			_infoMessage = New StringBuilder
 			Try
 				If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 					Throw New Exception(conn.ConnectionError)
@@ -65,9 +68,6 @@ Public Class API
 					cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18250)
 					cmd.CommandText = procResult.ProcName
 					cmd.Parameters.AddRange(params.ToArray())
-					' Must exist before the handler is attached, since Proc_InfoMessage appends to
-					' it.
-					_infoMessage = New StringBuilder
 
 
 					' Removed in Finally so the handler does not stay on the connection.

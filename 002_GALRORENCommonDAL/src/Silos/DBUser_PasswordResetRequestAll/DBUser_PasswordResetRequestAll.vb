@@ -70,6 +70,9 @@ Public Class API
             ' Taken before the connection opens, so the reported timing includes connection setup
             ' as well as the procedure run.
             Dim time As Long = System.DateTime.Now.Ticks
+            ' A fresh buffer per call, created before the handler is attached, keeps server
+            ' messages from an earlier run out of this result.
+            _infoMessage = New Text.StringBuilder()
             Try
                 If procConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                     ' A failed open is raised here so it reaches Finalise through the
@@ -83,9 +86,6 @@ Public Class API
                 cmd.CommandText = Result.ProcName
                 cmd.Parameters.AddRange(procParams.ToArray)
 
-                ' A fresh buffer per call, created before the handler is attached, keeps server
-                ' messages from an earlier run out of this result.
-                _infoMessage = New Text.StringBuilder()
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                 cmd.ExecuteNonQuery()

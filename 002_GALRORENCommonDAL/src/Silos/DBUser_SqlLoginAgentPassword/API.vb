@@ -45,6 +45,9 @@ Namespace Silos.DBUser_SqlLoginAgentPassword
 				Dim Conn As New Connection
 				Dim Proc As New SqlClient.SqlCommand
 				Dim ProcLaunchID As Long = DateTime.Now.Ticks
+				' A fresh buffer per call, so messages from an earlier execution are not
+				' carried over.
+				_infoMessage = New Text.StringBuilder
 				Try
 					If Not Conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 						Throw New Exception(Conn.ConnectionError)
@@ -54,9 +57,6 @@ Namespace Silos.DBUser_SqlLoginAgentPassword
 					Proc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18253)
 					Proc.CommandText = PPR.ProcName
 					Proc.Parameters.AddRange(PPRParams.ToArray)
-					' A fresh buffer per call, so messages from an earlier execution are not
-					' carried over.
-					_infoMessage = New Text.StringBuilder
 					' Server messages raised on this connection during execution are gathered into
 					' the result.
 					AddHandler Proc.Connection.InfoMessage, AddressOf Proc_InfoMessage

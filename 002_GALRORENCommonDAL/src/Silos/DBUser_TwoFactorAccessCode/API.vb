@@ -66,6 +66,9 @@ Public Class API
             Dim sqlComm As New SqlCommand
             Dim startTicks = DateTime.Now.Ticks
 
+            ' A new buffer for each call, created before the handler is attached, so messages
+            ' from an earlier call are not carried into this result.
+            _infoMessage = New StringBuilder
             Try
                 If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                     Throw (New Exception(conn.ConnectionError))
@@ -78,9 +81,6 @@ Public Class API
 
                 sqlComm.Parameters.AddRange(parametersList.ToArray())
 
-                ' A new buffer for each call, created before the handler is attached, so messages
-                ' from an earlier call are not carried into this result.
-                _infoMessage = New StringBuilder
                 AddHandler sqlComm.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 sqlComm.ExecuteNonQuery()
 

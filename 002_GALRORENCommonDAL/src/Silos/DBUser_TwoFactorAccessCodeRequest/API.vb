@@ -62,6 +62,7 @@ Namespace Silos.DBUser_TwoFactorAccessCodeRequest
                 Dim cmdSelect As SqlCommand = New SqlCommand
                 Dim starttick As Long = System.DateTime.Now.Ticks
 
+                _infoMessage = New Text.StringBuilder
                 Try
                     If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(conn.ConnectionError)
@@ -73,7 +74,6 @@ Namespace Silos.DBUser_TwoFactorAccessCodeRequest
                     cmdSelect.CommandText = prsReturn.ProcName
                     cmdSelect.Parameters.AddRange(listParameters.ToArray)
 
-                    _infoMessage = New Text.StringBuilder
                     AddHandler cmdSelect.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     cmdSelect.ExecuteNonQuery()
 

@@ -58,6 +58,9 @@ Public Class API
             Dim sqlComm As New SqlCommand
             Dim startTicks = DateTime.Now.Ticks
 
+            ' A new buffer per call, created before the handler is attached so that no message
+            ' is lost.
+            _infoMessage = New StringBuilder
             Try
                 If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                     Throw (New Exception(conn.ConnectionError))
@@ -70,9 +73,6 @@ Public Class API
 
                 sqlComm.Parameters.AddRange(parametersList.ToArray())
 
-                ' A new buffer per call, created before the handler is attached so that no message
-                ' is lost.
-                _infoMessage = New StringBuilder
                 AddHandler sqlComm.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 sqlComm.ExecuteNonQuery()
 

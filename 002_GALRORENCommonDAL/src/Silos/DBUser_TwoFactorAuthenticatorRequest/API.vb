@@ -46,6 +46,9 @@ Namespace Silos.DBUser_TwoFactorAuthenticatorRequest
         Dim cmd As New Microsoft.Data.SqlClient.SqlCommand
         StartDateStamp = DateTime.Now.Ticks
 
+        ' A fresh builder on each call keeps messages from an earlier execution out of this
+        ' result.
+        _infoMessage = New System.Text.StringBuilder
         Try
           If Not dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
             Throw New Exception(dbConn.ConnectionError)
@@ -58,10 +61,6 @@ Namespace Silos.DBUser_TwoFactorAuthenticatorRequest
           cmd.CommandText = Result.ProcName
 
           cmd.Parameters.AddRange(Params.ToArray)
-
-          ' A fresh builder on each call keeps messages from an earlier execution out of this
-          ' result.
-          _infoMessage = New System.Text.StringBuilder
 
           AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 

@@ -57,6 +57,7 @@ Namespace Silos.DBUser_Unauthorised
                 Dim sqlConn As New Connection
                 Dim sqlCmd As New SqlCommand
                 Dim sw As Long = Date.Now.Ticks
+                _infoMessage = New StringBuilder
                 Try
                     If Not sqlConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         ' An open failure is routed to the general-exception branch carrying the
@@ -70,7 +71,6 @@ Namespace Silos.DBUser_Unauthorised
                     sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21272)
                     sqlCmd.CommandText = pr.ProcName
                     sqlCmd.Parameters.AddRange(sqlParams.ToArray)
-                    _infoMessage = New StringBuilder
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     sqlCmd.ExecuteNonQuery()

@@ -125,6 +125,8 @@ Public Class API
 			' connect.
 			Dim ticksStart As Long = Date.Now.Ticks
 
+			' A fresh buffer per call, filled while the handler is attached.
+			_infoMessage = New Text.StringBuilder
 			Try
 
 				' A failed open becomes an exception so it is finalised like any other error.
@@ -137,8 +139,6 @@ Public Class API
 
 				cmd.Parameters.AddRange(params.ToArray)
 
-				' A fresh buffer per call, filled while the handler is attached.
-				_infoMessage = New Text.StringBuilder
 				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 				cmd.ExecuteNonQuery()

@@ -114,6 +114,7 @@ Public Class API
 			Dim cmd As New SqlCommand
 			Dim ticksStart As Long = Date.Now.Ticks
 
+			_infoMessage = New Text.StringBuilder
 			Try
 
 				' A failed open becomes an exception and is finalised like other errors.
@@ -126,7 +127,6 @@ Public Class API
 
 				cmd.Parameters.AddRange(params.ToArray)
 
-				_infoMessage = New Text.StringBuilder
 				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 				cmd.ExecuteNonQuery()

@@ -68,6 +68,7 @@ Public Class API
             ' time.
             Dim start As Long = DateTime.Now.Ticks
 
+            _infoMessage = New System.Text.StringBuilder
             Try
 
                 'Open db connection
@@ -94,7 +95,6 @@ Public Class API
                 cmd.Parameters.AddRange(sqlParamList.ToArray)
 
                 'Execute the Process: usp_Permissions_ProcessDBUser_VerifyEmailSent
-                _infoMessage = New System.Text.StringBuilder
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 cmd.ExecuteNonQuery()
 

@@ -43,6 +43,7 @@ Namespace Silos.DBUser_VerifyRequest
                 Dim conn = New Connection
                 Dim cmd = New SqlCommand
                 Dim StartTicks = DateTime.Now.Ticks
+                _infoMessage = New StringBuilder
                 Try
                     If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         ' This goes to the general catch below, so a connection failure is
@@ -55,7 +56,6 @@ Namespace Silos.DBUser_VerifyRequest
                     cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21276)
                     cmd.CommandText = oProcResult.ProcName
                     cmd.Parameters.AddRange(sParams.ToArray())
-                    _infoMessage = New StringBuilder
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     cmd.ExecuteNonQuery()
 

@@ -62,6 +62,8 @@ Public Class API
 			' Created before the Try so the Finally block can test its Connection.
 			Dim _cmd As New SqlClient.SqlCommand
 			Dim startTicks As Long = DateTime.Now.Ticks
+			'PRINT messages from sql appended to this json
+			_infoMessage = New StringBuilder
 			Try
 				'open
 				If Not _dbConn.OpenConn(Me._appDbCredentials.Server, Me._appDbCredentials.Database, Me._appDbCredentials.UserName, Me._appDbCredentials.Password) Then Throw New Exception(_dbConn.ConnectionError)
@@ -76,8 +78,6 @@ Public Class API
 					'add input parameters
 					.Parameters.AddRange(params.ToArray)
 
-					'PRINT messages from sql appended to this json
-					_infoMessage = New StringBuilder
 					' Attached before execution so messages raised during the run are captured. It
 					' is detached in Finally.
 					AddHandler .Connection.InfoMessage, AddressOf Me.Proc_InfoMessage

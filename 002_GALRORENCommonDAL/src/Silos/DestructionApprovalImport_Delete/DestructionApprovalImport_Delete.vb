@@ -64,6 +64,7 @@ Namespace Silos.DestructionApprovalImport_Delete
 
                 Dim startTicks As Long = Date.Now.Ticks
 
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     ' Open connection.
@@ -80,7 +81,6 @@ Namespace Silos.DestructionApprovalImport_Delete
                     cmd.Parameters.AddRange(parameters.ToArray)
 
                     ' Hook up the events...
-                    _infoMessage = New Text.StringBuilder
                     ' Must be attached before ExecuteNonQuery, or messages raised during the run
                     ' are lost.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -66,6 +66,7 @@ Namespace Silos.DestructionApprovalImport_DeleteInvalid
 
                 Dim startTicks As Long = Date.Now.Ticks
 
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     ' Open connection.
@@ -82,7 +83,6 @@ Namespace Silos.DestructionApprovalImport_DeleteInvalid
                     cmd.Parameters.AddRange(parameters.ToArray)
 
                     ' Hook up the events...
-                    _infoMessage = New Text.StringBuilder
                     ' The handler sits on the connection, so it must be attached before the call
                     ' to catch messages raised while the procedure runs.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -63,6 +63,7 @@ Namespace Silos.DestructionApprovalImport_Validate
 
                 Dim startTicks As Long = Date.Now.Ticks
 
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     ' Open connection.
@@ -81,7 +82,6 @@ Namespace Silos.DestructionApprovalImport_Validate
                     cmd.Parameters.AddRange(parameters.ToArray)
 
                     ' Hook up the events...
-                    _infoMessage = New Text.StringBuilder
                     ' Hooked to the connection before the run so every message raised during it is
                     ' caught.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -43,6 +43,9 @@ Public Class API
                 ' time.
                 Dim AppStart As Long = System.DateTime.Now.Ticks
 
+                ' Created fresh before the handler is attached, so each call collects only its
+                ' own messages.
+                _infoMessage = New StringBuilder
                 Try
 
                     If Not AppConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -54,9 +57,6 @@ Public Class API
                     AppCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22568)
                     AppCommand.CommandText = oProcResult.ProcName
                     AppCommand.Parameters.AddRange(paramList.ToArray)
-                    ' Created fresh before the handler is attached, so each call collects only its
-                    ' own messages.
-                    _infoMessage = New StringBuilder
                     AddHandler AppCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     AppCommand.ExecuteNonQuery()
                     ' The web cache timestamp is saved only by non-web callers, and only after the

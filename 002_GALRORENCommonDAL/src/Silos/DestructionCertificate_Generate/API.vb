@@ -53,6 +53,7 @@ Public Class API
             Dim Connection As New DAL.Framework.Connection
             Dim cmd As SqlCommand = New SqlCommand
             Dim t1 As Long = DateTime.Now.Ticks
+            _infoMessage = New Text.StringBuilder
             Try
 
                 ' A failed open becomes an exception, which the general Catch below records in the
@@ -66,7 +67,6 @@ Public Class API
                 cmd.CommandText = ProcResult.ProcName
                 cmd.Parameters.AddRange(sqlParams.ToArray)
 
-                _infoMessage = New Text.StringBuilder
                 ' Server messages are gathered from here until the handler is removed in Finally.
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 

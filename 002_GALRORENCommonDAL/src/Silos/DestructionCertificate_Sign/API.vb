@@ -58,6 +58,9 @@ Public Class API
             ' Taken before the connection opens, so the recorded time includes connecting.
             Dim procStart As Long = DateTime.Now.Ticks
 
+            ' A new builder for each run, so server messages from earlier calls are not
+            ' carried over.
+            _infoMessage = New StringBuilder
             Try
 
                 ' A failed open is thrown as a general Exception so it reaches Finalise through
@@ -71,9 +74,6 @@ Public Class API
 
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(procParams.ToArray)
-                    ' A new builder for each run, so server messages from earlier calls are not
-                    ' carried over.
-                    _infoMessage = New StringBuilder
 
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     cmd.ExecuteNonQuery()

@@ -59,6 +59,9 @@ Public Class API
             Dim command As New SqlCommand
 
             Dim start As Long = DateTime.Now.Ticks
+            ' Reset on each call so Information holds only the server messages from this
+            ' call.
+            _infoMessage = New StringBuilder
             Try
 
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -73,9 +76,6 @@ Public Class API
                     .CommandText = result.ProcName
                     .Parameters.AddRange(sqlParameters.ToArray)
 
-                    ' Reset on each call so Information holds only the server messages from this
-                    ' call.
-                    _infoMessage = New StringBuilder
                     AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     .ExecuteNonQuery()

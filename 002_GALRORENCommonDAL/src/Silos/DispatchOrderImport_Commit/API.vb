@@ -49,6 +49,8 @@ Namespace Silos.DispatchOrderImport_Commit
         ' Ticks are taken before the connection opens, so the recorded duration includes connect
         ' time.
         Dim _startTicks As Long = DateTime.Now.Ticks
+        ' A new builder for each call, so messages from an earlier commit do not carry over.
+        _infoMessage = New Text.StringBuilder
         Try
           If Not oConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) _
             Then
@@ -61,9 +63,6 @@ Namespace Silos.DispatchOrderImport_Commit
           _cmd.CommandText = _result.ProcName
 
           _cmd.Parameters.AddRange(_parameters.ToArray)
-
-          ' A new builder for each call, so messages from an earlier commit do not carry over.
-          _infoMessage = New Text.StringBuilder
 
           ' Attached before execution so that messages raised while the procedure runs are
           ' captured.

@@ -62,6 +62,9 @@ Namespace Silos.DispatchOrderImport_Delete
                 Dim sqlCmd As New SqlCommand
                 Dim epoch As Long = DateTime.Now.Ticks
 
+                ' Reset before the handler is attached, so only this run's messages reach
+                ' Information.
+                _infoMessage = New StringBuilder
                 Try
                     If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database,
                                     _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -75,9 +78,6 @@ Namespace Silos.DispatchOrderImport_Delete
                     sqlCmd.CommandText = retVal.ProcName
                     sqlCmd.Parameters.AddRange(_Parameters.ToArray())
 
-                    ' Reset before the handler is attached, so only this run's messages reach
-                    ' Information.
-                    _infoMessage = New StringBuilder
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     sqlCmd.ExecuteNonQuery()
 

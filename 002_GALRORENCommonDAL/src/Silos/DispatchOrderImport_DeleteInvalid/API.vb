@@ -62,6 +62,9 @@ Namespace Silos.DispatchOrderImport_DeleteInvalid
                 Dim sqlCmd As New SqlCommand
                 Dim epoch As Long = DateTime.Now.Ticks
 
+                ' A fresh buffer per run, so messages from an earlier call are not carried
+                ' into this result.
+                _infoMessage = New StringBuilder
                 Try
                     If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database,
                                     _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -75,9 +78,6 @@ Namespace Silos.DispatchOrderImport_DeleteInvalid
                     sqlCmd.CommandText = retVal.ProcName
                     sqlCmd.Parameters.AddRange(_Parameters.ToArray())
 
-                    ' A fresh buffer per run, so messages from an earlier call are not carried
-                    ' into this result.
-                    _infoMessage = New StringBuilder
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     sqlCmd.ExecuteNonQuery()
 

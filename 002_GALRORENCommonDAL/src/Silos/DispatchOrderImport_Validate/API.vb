@@ -62,6 +62,8 @@ Namespace Silos.DispatchOrderImport_Validate
                 Dim sqlCmd As New SqlCommand
                 Dim epoch As Long = DateTime.Now.Ticks
 
+                ' A new buffer each run, so no earlier call's messages reach this result.
+                _infoMessage = New StringBuilder
                 Try
                     If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database,
                                     _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -75,8 +77,6 @@ Namespace Silos.DispatchOrderImport_Validate
                     sqlCmd.CommandText = retVal.ProcName
                     sqlCmd.Parameters.AddRange(_Parameters.ToArray())
 
-                    ' A new buffer each run, so no earlier call's messages reach this result.
-                    _infoMessage = New StringBuilder
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     sqlCmd.ExecuteNonQuery()
 

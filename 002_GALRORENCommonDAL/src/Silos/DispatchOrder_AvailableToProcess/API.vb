@@ -119,6 +119,10 @@ Namespace Silos.DispatchOrder_AvailableToProcess
                 '===========================================================================
                 Dim startTicks As Long = Date.Now.Ticks
 
+                '===========================================================================
+                ' Reset our info message holder
+                '===========================================================================
+                _infoMessage = New Text.StringBuilder
                 ' Timing starts before the connection is opened, so the elapsed time given to
                 ' Finalise includes the open as well as the proc.
                 Try
@@ -146,11 +150,6 @@ Namespace Silos.DispatchOrder_AvailableToProcess
                     ' Once added here the parameters belong to this command and cannot be added to
                     ' another command.
                     Cmd.Parameters.AddRange(params.ToArray())
-
-                    '===========================================================================
-                    ' Reset our info message holder
-                    '===========================================================================
-                    _infoMessage = New Text.StringBuilder
 
                     '===========================================================================
                     ' Add our info message event handler

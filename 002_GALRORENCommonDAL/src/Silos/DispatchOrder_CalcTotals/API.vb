@@ -88,6 +88,8 @@ Public Class API
             Dim dbConnection As New Connection
             Dim command As New SqlCommand
             Dim t As Long = Date.Now.Ticks
+            ' A new builder per call, so messages from an earlier run are not carried over.
+            _infoMessage = New StringBuilder
             Try
                 If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbConnection.ConnectionError)
                 command.Connection = dbConnection.Conn
@@ -95,8 +97,6 @@ Public Class API
                 command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16439)
                 command.CommandText = procResult.ProcName
                 command.Parameters.AddRange(ParamList.ToArray())
-                ' A new builder per call, so messages from an earlier run are not carried over.
-                _infoMessage = New StringBuilder
                 ' Attached before execution so server informational messages raised by the
                 ' procedure are collected.
                 AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -71,6 +71,9 @@ Public Class API
             ' time.
             Dim cacheExpiryStartTime As Long = Date.Now.Ticks
 
+            ' A fresh buffer is used for each call so that Information carries only this
+            ' call's server messages.
+            _infoMessage = New Text.StringBuilder
             Try
 
                 If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -85,9 +88,6 @@ Public Class API
                 command.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16728)
                 command.CommandText = procResult.ProcName
                 command.Parameters.AddRange(parameters.ToArray)
-                ' A fresh buffer is used for each call so that Information carries only this
-                ' call's server messages.
-                _infoMessage = New Text.StringBuilder
                 AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                 command.ExecuteNonQuery()

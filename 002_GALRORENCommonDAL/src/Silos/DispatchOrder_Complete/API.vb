@@ -61,6 +61,9 @@ Namespace Silos.DispatchOrder_Complete
                 ' connect time.
                 Dim startTime As Long = Date.Now.Ticks
 
+                ' A fresh builder for each call, created before the handler is attached,
+                ' keeps messages from an earlier call out.
+                _infoMessage = New Text.StringBuilder
                 Try
                     If Not dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(dbConn.ConnectionError)
@@ -73,9 +76,6 @@ Namespace Silos.DispatchOrder_Complete
                         .CommandText = procResult.ProcName
                         .Parameters.AddRange(parameters.ToArray)
 
-                        ' A fresh builder for each call, created before the handler is attached,
-                        ' keeps messages from an earlier call out.
-                        _infoMessage = New Text.StringBuilder
                         AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                         .ExecuteNonQuery()

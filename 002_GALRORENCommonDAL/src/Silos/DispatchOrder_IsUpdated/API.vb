@@ -55,6 +55,9 @@ Public Class API
       ' Taken before connecting, so the recorded time includes opening the connection.
       Dim ProcStartTime As Long = Date.Now.Ticks
 
+      ' Reset per call before attaching the handler, so the result holds only this call's server
+      ' messages.
+      _infoMessage = New StringBuilder()
       Try
 #Region "Connect"
 
@@ -72,9 +75,6 @@ Public Class API
 
         Cmd.CommandText = r.ProcName
         Cmd.Parameters.AddRange(p.ToArray)
-        ' Reset per call before attaching the handler, so the result holds only this call's server
-        ' messages.
-        _infoMessage = New StringBuilder()
         AddHandler Cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
         Cmd.ExecuteNonQuery()
 

@@ -45,6 +45,8 @@ Public Class API
       Dim sqlc As New SqlCommand()
 
       Dim dtStart As Long = DateTime.Now.Ticks
+      ' A new builder per run, so messages from earlier runs are not carried over.
+      _infoMessage = New StringBuilder
       Try
 
         If Not conn.OpenConn(_appDbCredentials.Server,
@@ -59,8 +61,6 @@ Public Class API
         sqlc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17293)
         sqlc.CommandText = procResult.ProcName
         sqlc.Parameters.AddRange(parameters.ToArray)
-        ' A new builder per run, so messages from earlier runs are not carried over.
-        _infoMessage = New StringBuilder
         AddHandler sqlc.Connection.InfoMessage, AddressOf Proc_InfoMessage
         sqlc.ExecuteNonQuery()
 

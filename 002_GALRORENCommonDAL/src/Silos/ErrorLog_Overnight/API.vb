@@ -48,6 +48,9 @@ Namespace Silos.ErrorLog_Overnight
                 Dim sqlComm As New SqlClient.SqlCommand
                 ' The start time in ticks is passed to Finalise to time the execution.
                 Dim execStartTickCount As Long = Date.Now.Ticks
+                ' A new buffer per run keeps earlier runs' messages out. The handler is
+                ' attached before execution so messages from the procedure are captured.
+                _infoMessage = New Text.StringBuilder
                 Try
                     ' A failed open is caught by the general handler below and recorded in the
                     ' result, not thrown.
@@ -60,9 +63,6 @@ Namespace Silos.ErrorLog_Overnight
                         .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(20097)) 'If OverrideQueryTimeout is Nothing then retrieve the timeout from properties else supply it to the sql command object
                         .CommandText = result.ProcName
                         .Parameters.AddRange(sqlParams.ToArray)
-                        ' A new buffer per run keeps earlier runs' messages out. The handler is
-                        ' attached before execution so messages from the procedure are captured.
-                        _infoMessage = New Text.StringBuilder
                         AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage
                         .ExecuteNonQuery()
                     End With

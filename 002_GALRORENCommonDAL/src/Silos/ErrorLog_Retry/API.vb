@@ -39,6 +39,9 @@ Public Class API
             Dim dalCmd As New Microsoft.Data.SqlClient.SqlCommand
 
             Dim dtFrom As Long = Now.Ticks
+            ' A new buffer for each call, so that server messages from earlier runs are not
+            ' carried over.
+            _infoMessage = New System.Text.StringBuilder
             Try
                 If Not dalConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dalConn.ConnectionError)
 
@@ -49,9 +52,6 @@ Public Class API
                 dalCmd.CommandText = Execute.ProcName
                 dalCmd.Parameters.AddRange(paramList.ToArray)
 
-                ' A new buffer for each call, so that server messages from earlier runs are not
-                ' carried over.
-                _infoMessage = New System.Text.StringBuilder
                 AddHandler dalCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                 dalCmd.ExecuteNonQuery()

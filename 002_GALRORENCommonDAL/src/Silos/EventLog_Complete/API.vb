@@ -69,6 +69,7 @@ Public Class API
             Dim cmdQuery As New SqlCommand
             Dim queryTime As Long = Date.Now.Ticks
 
+            _infoMessage = New StringBuilder
             Try
 
                 'Get and open a database connection.
@@ -91,7 +92,6 @@ Public Class API
                 'Add parameters to the command object.
                 cmdQuery.Parameters.AddRange(params.ToArray)
 
-                _infoMessage = New StringBuilder
                 ' Attached before execution so PRINT and low-severity messages raised by the proc
                 ' reach the builder.
                 AddHandler cmdQuery.Connection.InfoMessage, AddressOf Proc_InfoMessage

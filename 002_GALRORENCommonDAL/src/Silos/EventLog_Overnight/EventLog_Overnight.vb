@@ -43,6 +43,10 @@ Namespace Silos.EventLog_Overnight
                 Dim conn As New Connection
                 Dim sqlComm As New SqlCommand
                 Dim StartTicks As Long = DateTime.Now.Ticks
+                ' A new buffer for each run keeps earlier messages out of this result.
+                ' It must exist before the handler is attached, because
+                ' Proc_InfoMessage appends to it.
+                _infoMessage = New Text.StringBuilder
                 Try
                     If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(conn.ConnectionError)
@@ -55,10 +59,6 @@ Namespace Silos.EventLog_Overnight
                             .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Common.Helpers.APSV.DataLayer.GetQueryTimeout(20098))
                             .CommandText = pr.ProcName
                             .Parameters.AddRange(ProcParams.ToArray)
-                            ' A new buffer for each run keeps earlier messages out of this result.
-                            ' It must exist before the handler is attached, because
-                            ' Proc_InfoMessage appends to it.
-                            _infoMessage = New Text.StringBuilder
                             AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage
                             .ExecuteNonQuery()
                         End With

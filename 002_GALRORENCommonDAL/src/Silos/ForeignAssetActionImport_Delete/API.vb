@@ -46,6 +46,7 @@ Public Class API
             ' Ticks are taken before the connection opens, so the recorded time includes
             ' connecting.
             Dim startTicks As Int64 = Date.Now.Ticks
+            _infoMessage = New Text.StringBuilder
             Try
                 If oConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                     ' A failed open becomes an exception, so the general Catch records it in the
@@ -59,7 +60,6 @@ Public Class API
                 oCommand.CommandText = procResult.ProcName
                 oCommand.Parameters.AddRange(listParams.ToArray)
 
-                _infoMessage = New Text.StringBuilder
                 ' Attached before the procedure runs so that server messages raised during it are
                 ' gathered.
                 AddHandler oCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

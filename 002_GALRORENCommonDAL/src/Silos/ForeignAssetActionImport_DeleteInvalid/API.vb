@@ -65,6 +65,7 @@ Namespace Silos.ForeignAssetActionImport_DeleteInvalid
 				Dim Cmd As New SqlCommand
 				Dim startTimeTicks As Long = DateTime.Now.Ticks
 
+				_infoMessage = New Text.StringBuilder
 				Try
 					'Open the connection
 					If Not Conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -79,7 +80,6 @@ Namespace Silos.ForeignAssetActionImport_DeleteInvalid
 					'Add the parameters
 					Cmd.Parameters.AddRange(sqlParamList.ToArray())
 
-					_infoMessage = New Text.StringBuilder
 					' Attached before execution so info messages raised by the procedure are
 					' appended to _infoMessage.
 					AddHandler Cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -45,6 +45,7 @@ Public Class API
             Dim oCommand As New SqlClient.SqlCommand
             ' Timing starts before the open, so connection time is counted in the result.
             Dim startTicks As Int64 = Date.Now.Ticks
+            _infoMessage = New Text.StringBuilder
             Try
                 If oConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                     ' Raising here sends an open failure to the general Catch, where it is
@@ -58,7 +59,6 @@ Public Class API
                 oCommand.CommandText = procResult.ProcName
                 oCommand.Parameters.AddRange(listParams.ToArray)
 
-                _infoMessage = New Text.StringBuilder
                 ' The handler must be in place before ExecuteNonQuery, or messages printed by the
                 ' procedure are lost.
                 AddHandler oCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

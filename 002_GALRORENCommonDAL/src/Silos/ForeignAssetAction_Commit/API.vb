@@ -44,6 +44,7 @@ Public Class API
             Dim oCommand As New SqlClient.SqlCommand
             ' Started before the connection opens, so the recorded duration includes connecting.
             Dim startTicks As Int64 = Date.Now.Ticks
+            _infoMessage = New Text.StringBuilder
             Try
                 If oConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                     ' Turns an open failure into an exception that the general Catch records in
@@ -57,7 +58,6 @@ Public Class API
                 oCommand.CommandText = procResult.ProcName
                 oCommand.Parameters.AddRange(listParams.ToArray)
 
-                _infoMessage = New Text.StringBuilder
                 ' Attached before execution so every server message the procedure raises is
                 ' collected.
                 AddHandler oCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -60,6 +60,7 @@ Namespace Silos.Login
 				Dim cmdProc As New SqlClient.SqlCommand
 				StartDateTime = DateTime.Now.Ticks
 
+				_infoMessage = New StringBuilder
 				Try
 					If Not DBConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(DBConn.ConnectionError)
 
@@ -70,7 +71,6 @@ Namespace Silos.Login
 					cmdProc.CommandText = ProcResult.ProcName
 					cmdProc.Parameters.AddRange(ParamList.ToArray())
 
-					_infoMessage = New StringBuilder
 					AddHandler cmdProc.Connection.InfoMessage, AddressOf Proc_InfoMessage
 					cmdProc.ExecuteNonQuery()
 

@@ -56,6 +56,9 @@ Namespace Silos.LoginSession_Overnight
 				Dim cmdProc As New SqlClient.SqlCommand
 				StartDateTime = DateTime.Now.Ticks
 
+				' A new builder for each call collects the server's informational messages
+				' raised while the procedure runs.
+				_infoMessage = New StringBuilder
 				Try
 					If Not DBConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(DBConn.ConnectionError)
 
@@ -71,9 +74,6 @@ Namespace Silos.LoginSession_Overnight
 					cmdProc.CommandText = ProcResult.ProcName
 					cmdProc.Parameters.AddRange(ParamList.ToArray())
 
-					' A new builder for each call collects the server's informational messages
-					' raised while the procedure runs.
-					_infoMessage = New StringBuilder
 					AddHandler cmdProc.Connection.InfoMessage, AddressOf Proc_InfoMessage
 					cmdProc.ExecuteNonQuery()
 

@@ -40,6 +40,7 @@ Namespace Silos.Overnight
                 ' Timing starts before the connection opens, so the recorded run time includes
                 ' connecting.
                 Dim sTicks As Long = DateTime.Now.Ticks
+                _infoMessage = New StringBuilder
                 Try
                     If Not dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(dbConn.ConnectionError)
@@ -51,7 +52,6 @@ Namespace Silos.Overnight
                     cmdProc.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(20215), OverrideQueryTimeout)
                     cmdProc.CommandText = result.ProcName
                     cmdProc.Parameters.AddRange(procParams.ToArray)
-                    _infoMessage = New StringBuilder
                     ' Attached after opening and before executing, so every server message from
                     ' the procedure is captured.
                     AddHandler cmdProc.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -42,6 +42,7 @@ Namespace Silos.PickListItem_Abort
 				Dim lDBConn As New Framework.Connection()
 				Dim lDBCmd As New Microsoft.Data.SqlClient.SqlCommand
 				Dim lStart As Long = Date.Now.Ticks
+				_infoMessage = New StringBuilder
 				Try
 					If Not lDBConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 						Throw New Exception(lDBConn.ConnectionError)
@@ -52,9 +53,8 @@ Namespace Silos.PickListItem_Abort
 					lDBCmd.CommandText = lProcResult.ProcName
 					lDBCmd.Parameters.AddRange(lParameters.ToArray)
 					'
-					_infoMessage = New StringBuilder
 					' Collects server info messages raised during this execution, such as PRINT
-					' output, into the buffer that was just reset.
+					' output, into the buffer reset for this call.
 					AddHandler lDBCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 					'
 					lDBCmd.ExecuteNonQuery()

@@ -78,6 +78,9 @@ Public Class API
             Dim cmd As New SqlClient.SqlCommand
 
             Dim startTime As Long = DateTime.Now.Ticks
+            ' A new builder on each call keeps Information limited to this run's server
+            ' messages.
+            _infoMessage = New Text.StringBuilder
             Try
 
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
@@ -88,10 +91,6 @@ Public Class API
                 cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20492)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(parameters.ToArray)
-
-                ' A new builder on each call keeps Information limited to this run's server
-                ' messages.
-                _infoMessage = New Text.StringBuilder
 
                 ' Collects messages the server sends that are not errors, such as PRINT output.
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

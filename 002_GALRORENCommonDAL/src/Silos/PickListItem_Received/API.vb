@@ -79,6 +79,7 @@ Public Class API
             Dim cmd As New SqlClient.SqlCommand
 
             Dim startTime As Long = DateTime.Now.Ticks
+            _infoMessage = New Text.StringBuilder
             Try
 
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
@@ -89,8 +90,6 @@ Public Class API
                 cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20500)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(parameters.ToArray)
-
-                _infoMessage = New Text.StringBuilder
 
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 

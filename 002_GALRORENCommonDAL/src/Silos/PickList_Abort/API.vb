@@ -60,6 +60,9 @@ Namespace Silos.PickList_Abort
                 ' the call.
                 Dim ts As Long = Date.Now.Ticks
 
+                ' New for each call and made before the handler is attached, so earlier
+                ' messages are not carried over.
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -73,9 +76,6 @@ Namespace Silos.PickList_Abort
                     Command.CommandText = pr.ProcName
                     Command.Parameters.AddRange(pms.ToArray)
 
-                    ' New for each call and made before the handler is attached, so earlier
-                    ' messages are not carried over.
-                    _infoMessage = New Text.StringBuilder
                     AddHandler Command.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     Command.ExecuteNonQuery()

@@ -69,6 +69,9 @@ Partial Public Class API
             Dim _SqlCmd As New SqlCommand
             Dim _startTicks As Long = Date.Now.Ticks
 
+            ' A new builder is created on each call before the handler is attached, so
+            ' messages from earlier calls are not carried over.
+            _infoMessage = New Text.StringBuilder
             Try
                 If Not _SQLConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     Throw New Exception(_SQLConn.ConnectionError)
@@ -79,9 +82,6 @@ Partial Public Class API
                 _SqlCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20445)
                 _SqlCmd.CommandText = ProcResult.ProcName
                 _SqlCmd.Parameters.AddRange(ParamsList.ToArray)
-                ' A new builder is created on each call before the handler is attached, so
-                ' messages from earlier calls are not carried over.
-                _infoMessage = New Text.StringBuilder
                 ' Collects the informational messages SQL Server sends while the procedure runs.
                 AddHandler _SqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 _SqlCmd.ExecuteNonQuery()

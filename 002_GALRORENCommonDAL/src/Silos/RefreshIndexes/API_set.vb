@@ -59,6 +59,9 @@ Namespace Silos.RefreshIndexes
                 Dim cmd As New SqlCommand
                 Dim startAddTicks As Long = DateTime.Now.Ticks
 
+                ' Instance field reset on each call, so one instance should run only one
+                ' Execute at a time.
+                _infoMessage = New StringBuilder
                 Try
                     Dim connOK As Boolean = conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password)
 
@@ -71,9 +74,6 @@ Namespace Silos.RefreshIndexes
                     cmd.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(16047), OverrideQueryTimeout)
                     cmd.CommandText = ResultDataSet.ProcName
                     cmd.Parameters.AddRange(parameters.ToArray())
-                    ' Instance field reset on each call, so one instance should run only one
-                    ' Execute at a time.
-                    _infoMessage = New StringBuilder
                     ' Attached before ExecuteNonQuery so messages the procedure prints are
                     ' collected while it runs.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -59,6 +59,9 @@ Namespace Silos.RefreshViews
                 Dim cmd As New SqlCommand
                 Dim startAddTicks As Long = DateTime.Now.Ticks
 
+                ' Shared by every call on this instance, so Execute calls on one instance must
+                ' not overlap.
+                _infoMessage = New StringBuilder
                 Try
                     Dim connOK As Boolean = conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password)
 
@@ -71,9 +74,6 @@ Namespace Silos.RefreshViews
                     cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16048)
                     cmd.CommandText = ResultDataSet.ProcName
                     cmd.Parameters.AddRange(parameters.ToArray())
-                    ' Shared by every call on this instance, so Execute calls on one instance must
-                    ' not overlap.
-                    _infoMessage = New StringBuilder
                     ' Hooked up before the procedure runs, or its printed messages would be lost.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     cmd.ExecuteNonQuery()

@@ -84,6 +84,8 @@ Namespace Silos.RepatAssetActionImport_Delete
                 ' init the ticker
                 Dim queryStartTicks As Long = Date.Now.Ticks
 
+                ' setup to catch any info or errors from the proc, to write to the Transaction history
+                _infoMessage = New StringBuilder
                 Try
 
                     ' open the db connection
@@ -102,8 +104,6 @@ Namespace Silos.RepatAssetActionImport_Delete
                     ' assign the parameters
                     sqlCmd.Parameters.AddRange(paramList.ToArray)
 
-                    ' setup to catch any info or errors from the proc, to write to the Transaction history
-                    _infoMessage = New StringBuilder
                     ' The handler is attached to the connection, not the command, so it must be
                     ' removed in Finally before the connection is closed and disposed.
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -76,6 +76,9 @@ Namespace Silos.RepatAssetActionImport_DeleteInvalid
 				Dim SQLCommand As New SqlCommand
 				Dim startTime As Long = Date.Now.Ticks
 
+				' A new builder before the handler is attached, so messages from an earlier
+				' run are not carried over.
+				_infoMessage = New StringBuilder
 				Try
 
 					If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -88,9 +91,6 @@ Namespace Silos.RepatAssetActionImport_DeleteInvalid
 					SQLCommand.CommandText = result.ProcName
 					SQLCommand.Parameters.AddRange(params.ToArray)
 
-					' A new builder before the handler is attached, so messages from an earlier
-					' run are not carried over.
-					_infoMessage = New StringBuilder
 					' InfoMessage receives PRINT output and low-severity RAISERROR messages raised
 					' by the proc.
 					AddHandler SQLCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

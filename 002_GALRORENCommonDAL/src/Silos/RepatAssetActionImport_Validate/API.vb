@@ -84,6 +84,8 @@ Namespace Silos.RepatAssetActionImport_Validate
                 ' init the ticker
                 Dim queryStartTicks As Long = Date.Now.Ticks
 
+                ' setup to catch any info or errors from the proc, to write to the Transaction history
+                _infoMessage = New StringBuilder
                 Try
 
                     ' open the db connection
@@ -102,8 +104,6 @@ Namespace Silos.RepatAssetActionImport_Validate
                     ' assign the parameters
                     sqlCmd.Parameters.AddRange(paramList.ToArray)
 
-                    ' setup to catch any info or errors from the proc, to write to the Transaction history
-                    _infoMessage = New StringBuilder
                     ' Attached to the connection, so it has to be removed in Finally while the
                     ' connection still exists.
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

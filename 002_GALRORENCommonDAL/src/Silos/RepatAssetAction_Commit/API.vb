@@ -46,6 +46,9 @@ Public Class API
             Dim sqlCmd As New SqlClient.SqlCommand
             ' Timing starts before the connection opens, so the connect time is counted.
             Dim startTicks As Long = Date.Now.Ticks
+            ' The buffer is reset before the handler is attached, so it holds only messages
+            ' from this call.
+            _infoMessage = New Text.StringBuilder
             Try
                 ' A failed open becomes an exception, so it is finalised by the general catch
                 ' below.
@@ -57,9 +60,6 @@ Public Class API
                 sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20356)
                 sqlCmd.CommandText = procResult.ProcName
                 sqlCmd.Parameters.AddRange(SQLParameters.ToArray)
-                ' The buffer is reset before the handler is attached, so it holds only messages
-                ' from this call.
-                _infoMessage = New Text.StringBuilder
                 AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 sqlCmd.ExecuteNonQuery()
                 If Not APSV.IsWeb Then

@@ -50,6 +50,8 @@ Namespace Silos.ReportFile_Refresh
 					Dim comm As New SqlCommand
 					Dim commStartTicks As Long = DateTime.Now.Ticks
 
+					' A new builder for each run keeps earlier messages out of this result.
+					_infoMessage = New Text.StringBuilder
 					Try
 
 						If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -61,8 +63,6 @@ Namespace Silos.ReportFile_Refresh
 						comm.CommandText = result.ProcName
 						comm.Parameters.AddRange(sqlParams.ToArray)
 
-						' A new builder for each run keeps earlier messages out of this result.
-						_infoMessage = New Text.StringBuilder
 						' SqlClient raises InfoMessage for PRINT output and low-severity messages
 						' during the call.
 						AddHandler comm.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -44,6 +44,7 @@ Namespace Silos.RevokeAndGrant
                 Dim ProcStopWatchTicks As Long = Date.Now.Ticks
 
 
+                _infoMessage = New Text.StringBuilder
                 Try
                     If Not Conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(Conn.ConnectionError)
@@ -55,7 +56,6 @@ Namespace Silos.RevokeAndGrant
                         Cmd.CommandText = lrReturn.ProcName
                         Cmd.Parameters.AddRange(lsSQLParameters.ToArray)
 
-                        _infoMessage = New Text.StringBuilder
                         AddHandler Cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                         'Execute proc

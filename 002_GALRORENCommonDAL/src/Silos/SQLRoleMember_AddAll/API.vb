@@ -71,6 +71,7 @@ Public Class API
       Dim proc As New SqlCommand
       Dim sqlStartTime = Date.Now.Ticks
 
+      _infoMessage = New Text.StringBuilder
       Try
         If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(conn.ConnectionError)
 
@@ -80,7 +81,6 @@ Public Class API
         proc.CommandText = result.ProcName
 
         proc.Parameters.AddRange(parms.ToArray)
-        _infoMessage = New Text.StringBuilder
         ' Server info messages raised while the proc runs are collected so they can go back in
         ' Information.
         AddHandler proc.Connection.InfoMessage, AddressOf Proc_InfoMessage

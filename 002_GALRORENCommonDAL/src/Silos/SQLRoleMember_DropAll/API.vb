@@ -44,6 +44,8 @@ Public Class API
       Dim proc As New SqlCommand
       Dim sqlStartTime = Date.Now.Ticks
 
+      ' A new builder is made per run, so messages from earlier runs are not carried over.
+      _infoMessage = New Text.StringBuilder
       Try
         If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(conn.ConnectionError)
 
@@ -54,8 +56,6 @@ Public Class API
         proc.CommandText = result.ProcName
 
         proc.Parameters.AddRange(parms.ToArray)
-        ' A new builder is made per run, so messages from earlier runs are not carried over.
-        _infoMessage = New Text.StringBuilder
         AddHandler proc.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
         proc.ExecuteNonQuery()

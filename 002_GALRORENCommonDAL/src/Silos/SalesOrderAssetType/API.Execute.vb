@@ -54,6 +54,7 @@ Namespace Silos.SalesOrderAssetType
         Dim Command As New SqlClient.SqlCommand
         Dim stopWatchStartTicks As Long = Date.Now.Ticks
 
+        _infoMessage = New Text.StringBuilder
         Try
 
           ' A failed open becomes an exception, so the command never runs and the general catch
@@ -71,7 +72,6 @@ Namespace Silos.SalesOrderAssetType
           '''''''''''''''''''''''''''''''''''''''''''''''''
           ' INFO MESSAGES
           '''''''''''''''''''''''''''''''''''''''''''''''''
-          _infoMessage = New Text.StringBuilder
           ' Server info messages raised during the call are appended to _infoMessage, which is
           ' recreated for each call and handed to ProcResult.Information in Finally.
           AddHandler Command.Connection.InfoMessage, AddressOf Proc_InfoMessage

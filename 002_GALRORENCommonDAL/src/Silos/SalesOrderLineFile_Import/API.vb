@@ -42,6 +42,9 @@ Namespace Silos.SalesOrderLineFile_Import
         Dim cmd As New SqlClient.SqlCommand
         ' Start time passed to Finalise for timing the call.
         Dim ticks As Long = System.DateTime.Now.Ticks
+        ' Reset for each call before the handler is attached, so only this run's server messages
+        ' are collected.
+        _infoMessage = New System.Text.StringBuilder()
         Try
           If Not conn.OpenConn(
           _appDbCredentials.Server,
@@ -60,9 +63,6 @@ Namespace Silos.SalesOrderLineFile_Import
           cmd.CommandText = procResult.ProcName
           cmd.Parameters.AddRange(sqlParameters.ToArray())
 
-          ' Reset for each call before the handler is attached, so only this run's server messages
-          ' are collected.
-          _infoMessage = New System.Text.StringBuilder()
           ' Attached before ExecuteNonQuery so PRINT and low-severity messages raised during the
           ' procedure are captured.
           AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

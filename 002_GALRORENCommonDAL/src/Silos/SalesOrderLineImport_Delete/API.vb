@@ -53,6 +53,8 @@ Public Class API
             Dim oCommand As SqlCommand = New SqlCommand
             ' Timing starts before the open, so connect time counts in the duration.
             st = Date.Now.Ticks
+            ' Reset per run so this result carries only its own messages.
+            _infoMessage = New Text.StringBuilder
             Try
                 If Not oConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     ' Thrown so a failed open is recorded by the general Catch below.
@@ -63,8 +65,6 @@ Public Class API
                 oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16464)
                 oCommand.CommandText = result.ProcName
                 oCommand.Parameters.AddRange(oParameters.ToArray)
-                ' Reset per run so this result carries only its own messages.
-                _infoMessage = New Text.StringBuilder
                 AddHandler oCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 oCommand.ExecuteNonQuery()
                 If Not APSV.IsWeb Then

@@ -52,6 +52,8 @@ Public Class API
             Dim oConnection As Connection = New Connection
             Dim oCommand As SqlCommand = New SqlCommand
             st = Date.Now.Ticks
+            ' A fresh buffer per run keeps earlier messages out of this result.
+            _infoMessage = New Text.StringBuilder
             Try
                 If Not oConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     ' A failed open is reported through the general Catch like any other error.
@@ -62,8 +64,6 @@ Public Class API
                 oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17726)
                 oCommand.CommandText = result.ProcName
                 oCommand.Parameters.AddRange(oParameters.ToArray)
-                ' A fresh buffer per run keeps earlier messages out of this result.
-                _infoMessage = New Text.StringBuilder
                 AddHandler oCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 oCommand.ExecuteNonQuery()
                 ' Reached only after the procedure succeeded, so a failure skips the web cache

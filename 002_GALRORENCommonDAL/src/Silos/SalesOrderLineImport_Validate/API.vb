@@ -53,6 +53,8 @@ Public Class API
             Dim oCommand As SqlCommand = New SqlCommand
             ' Tick count taken before connecting, so the duration includes the open.
             st = Date.Now.Ticks
+            ' New per run so earlier messages are not carried into this result.
+            _infoMessage = New Text.StringBuilder
             Try
                 If Not oConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     ' Lets the general Catch record a failed open in the result.
@@ -63,8 +65,6 @@ Public Class API
                 oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17737)
                 oCommand.CommandText = result.ProcName
                 oCommand.Parameters.AddRange(oParameters.ToArray)
-                ' New per run so earlier messages are not carried into this result.
-                _infoMessage = New Text.StringBuilder
                 AddHandler oCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 oCommand.ExecuteNonQuery()
                 result.Finalise(mc, st, Nothing, Nothing, Nothing, False)

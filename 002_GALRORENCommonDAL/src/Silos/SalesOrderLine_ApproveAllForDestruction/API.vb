@@ -79,6 +79,7 @@ Public Class API
             Dim dbCommand As New Microsoft.Data.SqlClient.SqlCommand
             Dim startDateTimeTicks = Date.Now.Ticks
 
+            _infoMessage = New System.Text.StringBuilder
             Try
                 ' Get a DB connection
                 If Not dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -93,7 +94,6 @@ Public Class API
                 dbCommand.Parameters.AddRange(sqlParameters.ToArray)
 
                 ' Trap the print/info statements of the sproc
-                _infoMessage = New System.Text.StringBuilder
                 ' Must be attached before ExecuteNonQuery, or messages printed during the run are
                 ' lost.
                 AddHandler dbCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

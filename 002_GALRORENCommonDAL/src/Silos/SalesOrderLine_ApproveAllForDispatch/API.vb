@@ -109,6 +109,7 @@ Public Class API
             ' 10,000,000 ticks.
             Dim stopWatch As Long = Date.Now().Ticks
 
+            _infoMessage = New StringBuilder()
             Try
                 'Open a connection
                 If db.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
@@ -127,9 +128,8 @@ Public Class API
                 cmd.Parameters.AddRange(parameters.ToArray)
 
                 'Execute sproc
-                _infoMessage = New StringBuilder()
                 ' The handler is attached before execution so that messages the server raises
-                ' while the procedure runs are collected into the buffer created just above.
+                ' while the procedure runs are collected into the buffer created for this call.
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 cmd.ExecuteNonQuery()
 

@@ -49,6 +49,9 @@ Namespace Silos.SalesOrderLine_ApproveDispatch
         Dim sqlConnection As New Connection
         Dim sqlCommand As New SqlCommand
         Dim startTicks As Long = DateTime.Now.Ticks
+        ' A new buffer is made before the handler is attached, so the result gets only this
+        ' call's server messages.
+        _infoMessage = New Text.StringBuilder
         Try
 
           If Not sqlConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -63,9 +66,6 @@ Namespace Silos.SalesOrderLine_ApproveDispatch
           sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16393)
           sqlCommand.CommandText = result.ProcName
           sqlCommand.Parameters.AddRange(params.ToArray)
-          ' A new buffer is made before the handler is attached, so the result gets only this
-          ' call's server messages.
-          _infoMessage = New Text.StringBuilder
           AddHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
           sqlCommand.ExecuteNonQuery()

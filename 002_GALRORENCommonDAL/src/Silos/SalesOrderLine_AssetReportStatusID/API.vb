@@ -50,6 +50,8 @@ Public Class API
 
       Dim procResultTicks As Long = Date.Now.Ticks
 
+      ' A new buffer for each run, so messages from an earlier run do not carry over.
+      _infoMessage = New Text.StringBuilder
       Try
         If Not DB.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
           Throw New Exception(DB.ConnectionError)
@@ -61,8 +63,6 @@ Public Class API
         comm.CommandText = PR.ProcName
         comm.Parameters.AddRange(params.ToArray)
 
-        ' A new buffer for each run, so messages from an earlier run do not carry over.
-        _infoMessage = New Text.StringBuilder
         ' Attached before execution so PRINT and low-severity messages raised while the procedure
         ' runs are collected.
         AddHandler comm.Connection.InfoMessage, AddressOf Proc_InfoMessage

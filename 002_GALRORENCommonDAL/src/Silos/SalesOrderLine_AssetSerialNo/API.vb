@@ -65,6 +65,9 @@ Namespace Silos.SalesOrderLine_AssetSerialNo
 
                 Dim QueryStart As Long = Date.Now.Ticks
 
+                ' A new buffer per call keeps server messages from an earlier run out of this
+                ' result.
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     If Not Connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(Connection.ConnectionError)
@@ -76,9 +79,6 @@ Namespace Silos.SalesOrderLine_AssetSerialNo
 
                     SQLCom.Parameters.AddRange(SQLParameters.ToArray)
 
-                    ' A new buffer per call keeps server messages from an earlier run out of this
-                    ' result.
-                    _infoMessage = New Text.StringBuilder
                     AddHandler SQLCom.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     SQLCom.ExecuteNonQuery()

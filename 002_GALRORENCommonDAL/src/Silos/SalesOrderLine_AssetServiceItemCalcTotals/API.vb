@@ -37,6 +37,9 @@ Namespace Silos.SalesOrderLine_AssetServiceItemCalcTotals
                 Dim conn As New Framework.Connection
                 Dim sqlComm As New Microsoft.Data.SqlClient.SqlCommand
                 Dim startTime = Date.Now.Ticks
+                ' A fresh builder per call keeps server messages from an earlier run out of
+                ' this result.
+                _infoMessage = New System.Text.StringBuilder
                 Try
                     If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(conn.ConnectionError)
@@ -47,9 +50,6 @@ Namespace Silos.SalesOrderLine_AssetServiceItemCalcTotals
                     sqlComm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), APSV.DataLayer.GetQueryTimeout(21940))
                     sqlComm.CommandText = procResult.ProcName
                     sqlComm.Parameters.AddRange(procParams.ToArray)
-                    ' A fresh builder per call keeps server messages from an earlier run out of
-                    ' this result.
-                    _infoMessage = New System.Text.StringBuilder
                     AddHandler sqlComm.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     sqlComm.ExecuteNonQuery()
                     If Not APSV.IsWeb Then

@@ -69,6 +69,9 @@ Optional ByVal OverrideQueryTimeout As Integer? = Nothing
 
         ProcCallStatsID = DateTime.Now.Ticks
 
+        ' Reset before the handler is attached, so only this call's server messages are
+        ' collected.
+        _infoMessage = New StringBuilder()
         Try
           If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
             Throw New Exception(cn.ConnectionError)
@@ -81,9 +84,6 @@ Optional ByVal OverrideQueryTimeout As Integer? = Nothing
           cm.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(20272), CType(OverrideQueryTimeout, Integer))
           cm.CommandText = ProcResult.ProcName
           cm.Parameters.AddRange(Parameters.ToArray())
-          ' Reset before the handler is attached, so only this call's server messages are
-          ' collected.
-          _infoMessage = New StringBuilder()
           AddHandler cm.Connection.InfoMessage, AddressOf Proc_InfoMessage
           cm.ExecuteNonQuery()
 

@@ -48,6 +48,7 @@ Public Class API
             ' Timing starts before the connection opens, so the recorded duration includes
             ' connecting.
             Dim StartedExecution As Long = DateTime.Now.Ticks
+            _infoMessage = New StringBuilder
             Try
                 If Not cnxn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(cnxn.ConnectionError)
                 cmd.Connection = cnxn.Conn
@@ -57,7 +58,6 @@ Public Class API
                 cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16336))
                 cmd.CommandText = procResult.ProcName
                 cmd.Parameters.AddRange(params.ToArray())
-                _infoMessage = New StringBuilder
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 cmd.ExecuteNonQuery()
                 ' The web cache expiry is saved only after the procedure succeeds and only outside

@@ -108,6 +108,9 @@ Public Class API
             ' Timing starts before the connection opens, so the reported duration includes
             ' connecting.
             Dim startTicks As Long = DateTime.Now.Ticks
+            ' The buffer must exist before the handler is attached, because Proc_InfoMessage
+            ' appends to it. A new buffer on each call keeps messages from earlier runs out.
+            _infoMessage = New Text.StringBuilder
             Try
                 ' A failed open is thrown so the general handler below turns it into a failed
                 ' result.
@@ -120,9 +123,6 @@ Public Class API
                 comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16337)
                 comm.CommandText = result.ProcName
                 comm.Parameters.AddRange(params.ToArray)
-                ' The buffer must exist before the handler is attached, because Proc_InfoMessage
-                ' appends to it. A new buffer on each call keeps messages from earlier runs out.
-                _infoMessage = New Text.StringBuilder
                 AddHandler comm.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 comm.ExecuteNonQuery()
                 ' A DBNull output becomes Nothing. Otherwise the boxed Integer is unboxed into

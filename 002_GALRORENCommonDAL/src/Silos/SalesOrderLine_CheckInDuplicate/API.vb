@@ -73,6 +73,9 @@ Namespace Silos.SalesOrderLine_CheckInDuplicate
         Dim cn As New Connection
         Dim cmd As New SqlClient.SqlCommand
         Dim startTicks As Long = Date.Now().Ticks
+        ' A fresh builder on each call keeps server messages from an earlier call out of this
+        ' result.
+        _infoMessage = New Text.StringBuilder()
         Try
           ' A failed open throws here, so the general Exception handler below records it in the
           ' result instead of letting it leave the method.
@@ -85,9 +88,6 @@ Namespace Silos.SalesOrderLine_CheckInDuplicate
           cmd.CommandText = result.ProcName
           cmd.Parameters.AddRange(args.ToArray)
 
-          ' A fresh builder on each call keeps server messages from an earlier call out of this
-          ' result.
-          _infoMessage = New Text.StringBuilder()
           ' Attached before execution so messages the procedure sends while running are collected.
           AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
           cmd.ExecuteNonQuery()

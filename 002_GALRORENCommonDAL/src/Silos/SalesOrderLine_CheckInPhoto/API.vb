@@ -59,6 +59,7 @@ Namespace Silos.SalesOrderLine_CheckInPhoto
         Dim sqlCommand As New SqlCommand
         Dim procStarted As Long = DateTime.Now.Ticks
 
+        _infoMessage = New StringBuilder
         Try
 
           'Get SQL Connection
@@ -75,7 +76,6 @@ Namespace Silos.SalesOrderLine_CheckInPhoto
           sqlCommand.Parameters.AddRange(parameters.ToArray)
 
           'Listen for Proc Information & Warning Messages (e.g. SQL Print Statements, Severity <= 10 errors)
-          _infoMessage = New StringBuilder
           ' The handler is attached to the connection, so it must be removed in Finally. PRINT
           ' output and severity 10 or lower messages arrive here instead of raising errors.
           AddHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -57,6 +57,9 @@ Namespace Silos.SalesOrderLine_CheckedInRefresh
                 Dim sqlCmd As New SqlCommand
                 Dim startTicks As Long = CDate(DateTime.Now).Ticks
 
+                ' A new builder for each run, so messages from an earlier run are not returned
+                ' again.
+                _infoMessage = New StringBuilder
                 Try
 
                     If Not DALConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -68,10 +71,6 @@ Namespace Silos.SalesOrderLine_CheckedInRefresh
                     sqlCmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(19277))
                     sqlCmd.CommandText = result.ProcName
                     sqlCmd.Parameters.AddRange(parameters.ToArray)
-
-                    ' A new builder for each run, so messages from an earlier run are not returned
-                    ' again.
-                    _infoMessage = New StringBuilder
 
                     ' Attached before execution, so informational messages raised while the
                     ' procedure runs are captured.

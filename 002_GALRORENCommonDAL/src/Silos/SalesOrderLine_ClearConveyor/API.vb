@@ -49,6 +49,9 @@ Public Class API
             ' Start ticks, passed to Finalise to time the call.
             Dim t = DateTime.Now.Ticks
 
+            ' A fresh buffer for each run, so the server messages from one call never carry
+            ' into the next.
+            _infoMessage = New Text.StringBuilder
             Try
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
 
@@ -58,9 +61,6 @@ Public Class API
                 cmd.CommandText = pr.ProcName
                 cmd.Parameters.AddRange(parameters.ToArray())
 
-                ' A fresh buffer for each run, so the server messages from one call never carry
-                ' into the next.
-                _infoMessage = New Text.StringBuilder
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                 cmd.ExecuteNonQuery()

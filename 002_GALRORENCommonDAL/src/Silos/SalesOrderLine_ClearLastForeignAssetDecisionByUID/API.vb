@@ -42,6 +42,10 @@ Namespace Silos.SalesOrderLine_ClearLastForeignAssetDecisionByUID
                 ' connecting.
                 Dim timeCheck As Long = Date.Now.Ticks
 
+                ' A fresh builder per run keeps Information limited to this run's server
+                ' messages. It must exist before the handler is attached, because
+                ' Proc_InfoMessage appends to it.
+                _infoMessage = new StringBuilder
                 Try
                     If Not processConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(processConnection.ConnectionError)
@@ -53,10 +57,6 @@ Namespace Silos.SalesOrderLine_ClearLastForeignAssetDecisionByUID
                     processCommand.CommandText = result.ProcName
                     processCommand.Parameters.AddRange(parameters.ToArray)
 
-                    ' A fresh builder per run keeps Information limited to this run's server
-                    ' messages. It must exist before the handler is attached, because
-                    ' Proc_InfoMessage appends to it.
-                    _infoMessage = new StringBuilder
                     AddHandler processCommand.Connection.InfoMessage, New SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)
                     
                     processCommand.ExecuteNonQuery()
@@ -72,8 +72,7 @@ Namespace Silos.SalesOrderLine_ClearLastForeignAssetDecisionByUID
                 Catch ex As Exception
                     result.Finalise(cacheContext, timeCheck, Nothing, ex, Nothing, False)
                 Finally
-                    ' If the connection fails to open, this call never resets the builder, so it
-                    ' holds the previous call's messages, or Nothing on the first call.
+                    ' If the connection fails to open, this is the empty builder made for this call.
                     result.Information = _infoMessage
                     ' Connection stays Nothing when opening failed before it was assigned, so the
                     ' handler is removed only when it was added.

@@ -52,6 +52,8 @@ Public Class API
             ' Timing starts before the connection opens, so the recorded duration includes connect
             ' time.
             Dim startTicks As Long = System.DateTime.Now.Ticks
+            ' A fresh buffer per call keeps earlier server messages out of this result.
+            _infoMessage = New Text.StringBuilder
             Try
                 If dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(dbConn.ConnectionError)
                 myCmd.Connection = dbConn.Conn
@@ -59,8 +61,6 @@ Public Class API
                 myCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20400)
                 myCmd.CommandText = pr.ProcName
                 myCmd.Parameters.AddRange(args.ToArray)
-                ' A fresh buffer per call keeps earlier server messages out of this result.
-                _infoMessage = New Text.StringBuilder
                 AddHandler myCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 myCmd.ExecuteNonQuery()
                 ' Web cache expiry is saved only outside the web host and only after a successful

@@ -69,6 +69,9 @@ Public Class API
 
             ' Taken before the connection opens, so the recorded duration includes connecting.
             Dim start As Long = Date.Now.Ticks
+            ' Reset for each call before the handler is attached, so server messages from a
+            ' previous run are not carried into this result.
+            _infoMessage = New Text.StringBuilder
             Try
 
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database,
@@ -83,9 +86,6 @@ Public Class API
                 cmd.Parameters.AddRange(params.ToArray())
 
 
-                ' Reset for each call before the handler is attached, so server messages from a
-                ' previous run are not carried into this result.
-                _infoMessage = New Text.StringBuilder
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                 cmd.ExecuteNonQuery()
                 If Not APSV.IsWeb Then 'Reset next check

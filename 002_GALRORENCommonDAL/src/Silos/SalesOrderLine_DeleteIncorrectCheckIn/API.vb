@@ -71,6 +71,8 @@ Namespace Silos.SalesOrderLine_DeleteIncorrectCheckIn
 
         Dim appStarted As Long = Date.Now.Ticks
 
+        'Clear any previous entry
+        _infoMessage = New StringBuilder
         Try
           If Not db.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
             Throw New Exception(db.ConnectionError)
@@ -85,8 +87,6 @@ Namespace Silos.SalesOrderLine_DeleteIncorrectCheckIn
           End With
 
 
-          'Clear any previous entry
-          _infoMessage = New StringBuilder
           ' Attached before execution so PRINT and other informational messages raised by the
           ' procedure are captured.
           AddHandler proc.Connection.InfoMessage, AddressOf Proc_InfoMessage

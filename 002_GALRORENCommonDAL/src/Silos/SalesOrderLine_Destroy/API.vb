@@ -81,6 +81,7 @@ Namespace Silos.SalesOrderLine_Destroy
 				' took.
 				Dim processStarted As Long = Date.Now.Ticks
 
+				_infoMessage = New Text.StringBuilder
 				' Failures are recorded on ProcResult through Finalise rather than thrown, so
 				' callers must check the returned result.
 				Try
@@ -100,7 +101,6 @@ Namespace Silos.SalesOrderLine_Destroy
 					'* information messages returned from a proc execution therefore need to be returned in this code
 					'* segment as both an error and a string, the latter enabling parsing by the calling code
 					'**********************************************************************************************************
-					_infoMessage = New Text.StringBuilder
 					' The handler must be attached before ExecuteNonQuery, or messages raised
 					' during the proc are lost.
 					AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -62,6 +62,7 @@ Public Class API
 			Dim cmd As New SqlCommand
 			' Timing starts before the connection opens, so it includes connect time.
 			Dim startTicks As Int64 = Date.Now.Ticks
+			_infoMessage = New StringBuilder()
 			Try
 
 				If Not _conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -74,7 +75,6 @@ Public Class API
 				cmd.CommandText = rtn.ProcName
 				cmd.Parameters.AddRange(parameters.ToArray)
 
-				_infoMessage = New StringBuilder()
 				' The handler is attached before ExecuteNonQuery so that messages the procedure
 				' raises while it runs are captured.
 				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

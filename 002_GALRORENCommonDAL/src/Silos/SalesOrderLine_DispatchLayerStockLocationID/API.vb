@@ -106,6 +106,10 @@ Namespace Silos.SalesOrderLine_DispatchLayerStockLocationID
                     ' connect time.
                     Dim ticksStart As Long = DateTime.Now.Ticks
 
+                    ' A fresh builder on each call keeps messages from an earlier execution
+                    ' out of this result; it must exist before the handler below can append to
+                    ' it.
+                    _infoMessage = New System.Text.StringBuilder
                     Try
 
                         If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -119,11 +123,6 @@ Namespace Silos.SalesOrderLine_DispatchLayerStockLocationID
                         cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20642)
                         cmd.CommandText = proc.ProcName
                         cmd.Parameters.AddRange(parameters.ToArray())
-
-                        ' A fresh builder on each call keeps messages from an earlier execution
-                        ' out of this result; it must exist before the handler below can append to
-                        ' it.
-                        _infoMessage = New System.Text.StringBuilder
 
                         AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                         cmd.ExecuteNonQuery()

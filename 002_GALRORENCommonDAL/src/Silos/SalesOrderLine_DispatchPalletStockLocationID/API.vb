@@ -72,6 +72,9 @@ Namespace Silos.SalesOrderLine_DispatchPalletStockLocationID
 
 				' Taken before opening the connection, so the recorded time includes the open.
 				Dim ticks As Long = DateTime.Now.Ticks
+				' Reset per call so server messages from earlier calls on this instance are
+				' not carried over.
+				_infoMessage = New Text.StringBuilder
 				Try
 					If Not oConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 						Throw New Exception(oConn.ConnectionError)
@@ -81,9 +84,6 @@ Namespace Silos.SalesOrderLine_DispatchPalletStockLocationID
 					oCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20668)
 					oCmd.CommandText = objRes.ProcName
 					oCmd.Parameters.AddRange(objParameters.ToArray())
-					' Reset per call so server messages from earlier calls on this instance are
-					' not carried over.
-					_infoMessage = New Text.StringBuilder
 					AddHandler oCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 					oCmd.ExecuteNonQuery()
 

@@ -62,6 +62,7 @@ Namespace Silos.SalesOrderLine_ForeignAssetConsignmentClientEmailSent
         ' The start time goes to Finalise, which uses it to time the call.
         Dim dtStartTicks As Long = DateTime.Now.Ticks
 
+        _infoMessage = New System.Text.StringBuilder
         Try
           ' Open Connection
           If Not Conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(Conn.ConnectionError)
@@ -74,7 +75,6 @@ Namespace Silos.SalesOrderLine_ForeignAssetConsignmentClientEmailSent
           Cmd.Parameters.AddRange(listParams.ToArray)
 
           ' Connection Info event handler to get select data from Proc
-          _infoMessage = New System.Text.StringBuilder
           AddHandler Cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
           ' Run Proc

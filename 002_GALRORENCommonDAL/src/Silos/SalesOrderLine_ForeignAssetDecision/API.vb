@@ -67,6 +67,9 @@ Public Class API
 			' connection.
 			Dim _start As Long = Date.Now.Ticks
 
+			' Reset on every call. Info messages raised during ExecuteNonQuery collect here
+			' through Proc_InfoMessage.
+			_infoMessage = New StringBuilder
 			Try
 
 				If Not _conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -81,10 +84,6 @@ Public Class API
 				_command.CommandText = _result.ProcName
 
 				_command.Parameters.AddRange(SParams.ToArray)
-
-				' Reset on every call. Info messages raised during ExecuteNonQuery collect here
-				' through Proc_InfoMessage.
-				_infoMessage = New StringBuilder
 
 				AddHandler _command.Connection.InfoMessage, AddressOf Proc_InfoMessage
 

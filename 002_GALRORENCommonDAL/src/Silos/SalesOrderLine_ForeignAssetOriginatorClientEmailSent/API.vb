@@ -68,6 +68,8 @@ Namespace Silos.SalesOrderLine_ForeignAssetOriginatorClientEmailSent
           Dim cmd As New SqlCommand
           Dim eventLogID As Long = DateTime.Now.Ticks
 
+          ' The builder is instance state and holds the messages of the latest call only.
+          _infoMessage = New Text.StringBuilder
           Try
             If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
               Throw New System.Exception(connection.ConnectionError)
@@ -79,8 +81,6 @@ Namespace Silos.SalesOrderLine_ForeignAssetOriginatorClientEmailSent
             cmd.CommandText = result.ProcName
             cmd.Parameters.AddRange(paranetersection.ToArray)
 
-            ' The builder is instance state and holds the messages of the latest call only.
-            _infoMessage = New Text.StringBuilder
             ' Messages the server sends alongside the command arrive here; they are collected, not
             ' raised as errors.
             AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -7,7 +7,7 @@ Namespace Silos.SalesOrderLine_OperativeProcessingCalc
 
 		Private ReadOnly _appDbCredentials As AppDBCredentials
 		''' <summary>
-		''' This buffer belongs to the instance, not the call. Each Execute replaces it once the
+		''' This buffer belongs to the instance, not the call. Each Execute replaces it before the
 		''' connection opens.
 		''' </summary>
 		Private _infoMessage As Text.StringBuilder
@@ -50,6 +50,7 @@ Namespace Silos.SalesOrderLine_OperativeProcessingCalc
 
 				Dim ProcStartTimeTicks As Long = Date.Now.Ticks
 
+				_infoMessage = New Text.StringBuilder
 				Try
 
 					If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -61,7 +62,6 @@ Namespace Silos.SalesOrderLine_OperativeProcessingCalc
 						sqlCommand.CommandText = result.ProcName
 						sqlCommand.Parameters.AddRange(params.ToArray)
 
-						_infoMessage = New Text.StringBuilder
 						' Captures the server's informational and PRINT messages so they reach
 						' result.Information.
 						AddHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -39,6 +39,8 @@ Namespace Silos.SalesOrderLine_OperativeProcessingRefresh
         Dim sqlCmd As New SqlCommand
         Dim startTime As Long = Date.Now.Ticks
 
+        ' A new builder per call keeps messages from earlier calls out of this result.
+        _infoMessage = New Text.StringBuilder
         Try
           If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(conn.ConnectionError)
 
@@ -48,9 +50,6 @@ Namespace Silos.SalesOrderLine_OperativeProcessingRefresh
           sqlCmd.CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(19274))
           sqlCmd.CommandText = res.ProcName
           sqlCmd.Parameters.AddRange(sqlParameters.ToArray)
-
-          ' A new builder per call keeps messages from earlier calls out of this result.
-          _infoMessage = New Text.StringBuilder
 
           AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 

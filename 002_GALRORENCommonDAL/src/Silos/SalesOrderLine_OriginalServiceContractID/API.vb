@@ -47,6 +47,7 @@ Namespace Silos.SalesOrderLine_OriginalServiceContractID
                 ' Taken before the connection opens, so the timing passed to Finalise includes
                 ' connection time.
                 Dim startTicks As Long = System.DateTime.Now.Ticks
+                _infoMessage = New StringBuilder
                 Try
                     If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         ' A failed open is caught by the general Catch below and recorded as an
@@ -58,7 +59,6 @@ Namespace Silos.SalesOrderLine_OriginalServiceContractID
                     command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19591)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray)
-                    _infoMessage = New StringBuilder
                     ' Attached before ExecuteNonQuery so server messages raised while the
                     ' procedure runs are captured. The builder is recreated per call so earlier
                     ' messages do not carry over.

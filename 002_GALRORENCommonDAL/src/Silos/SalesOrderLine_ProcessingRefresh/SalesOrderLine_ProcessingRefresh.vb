@@ -55,6 +55,9 @@ Namespace Silos.SalesOrderLine_ProcessingRefresh
                 Dim sqlCmd As New SqlCommand
                 Dim lStart As Long = Date.Now.Ticks
 
+                ' A fresh builder for each call, so Information holds only this run's server
+                ' messages.
+                _infoMessage = New StringBuilder()
                 Try
 
                     ' Open a connection...
@@ -75,9 +78,6 @@ Namespace Silos.SalesOrderLine_ProcessingRefresh
 
                     sqlCmd.Parameters.AddRange(sqlparams.ToArray)
 
-                    ' A fresh builder for each call, so Information holds only this run's server
-                    ' messages.
-                    _infoMessage = New StringBuilder()
                     ' The handler is attached before ExecuteNonQuery so messages raised while the
                     ' procedure runs are collected.
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

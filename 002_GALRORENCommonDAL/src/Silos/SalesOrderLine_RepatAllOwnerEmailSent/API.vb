@@ -57,6 +57,9 @@ Public Class API
 
             Dim startTicks As Long = DateTime.Now.Ticks
 
+            ' Recreated on each call. It collects server info messages raised on this
+            ' connection while the procedure runs.
+            _infoMessage = New Text.StringBuilder
             Try
 
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
@@ -66,9 +69,6 @@ Public Class API
                 dbCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20369)
                 dbCmd.CommandText = result.ProcName
                 dbCmd.Parameters.AddRange(params.ToArray)
-                ' Recreated on each call. It collects server info messages raised on this
-                ' connection while the procedure runs.
-                _infoMessage = New Text.StringBuilder
                 AddHandler dbCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                 dbCmd.ExecuteNonQuery()

@@ -68,6 +68,10 @@ Namespace Silos.SalesOrderLine_RepatAssetDecision
                     ' includes connection time.
                     Dim StartTicks As Long = System.DateTime.Now.Ticks
 
+                    ' A new builder on each call keeps server messages from an earlier
+                    ' call out of this result; the builder itself is what ends up in
+                    ' Result.Information.
+                    _infoMessage = New System.Text.StringBuilder
                     Try
 
                         If Not _CN.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -82,11 +86,6 @@ Namespace Silos.SalesOrderLine_RepatAssetDecision
                                 .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20408)
                                 .CommandText = Result.ProcName
                                 .Parameters.AddRange(Params.ToArray)
-
-                                ' A new builder on each call keeps server messages from an earlier
-                                ' call out of this result; the builder itself is what ends up in
-                                ' Result.Information.
-                                _infoMessage = New System.Text.StringBuilder
 
                                 AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage
 

@@ -52,6 +52,7 @@ Public Class API
             ' Ticks are taken before the connection opens, so the recorded timing includes connect
             ' time as well as the procedure run.
             Dim DBExecutionStartTime As Long = System.DateTime.Now.Ticks
+            _infoMessage = New StringBuilder
             Try
                 If Not Conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(Conn.ConnectionError)
 
@@ -63,7 +64,6 @@ Public Class API
                     .Parameters.AddRange(spCmdParams.ToArray)
                 End With
 
-                _infoMessage = New StringBuilder
                 ' Attached after the connection opens and before the procedure runs, so server
                 ' messages raised during execution reach this call's buffer.
                 AddHandler spCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

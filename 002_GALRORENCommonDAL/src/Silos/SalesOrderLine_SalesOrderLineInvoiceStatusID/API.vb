@@ -51,6 +51,9 @@ Namespace Silos.SalesOrderLine_SalesOrderLineInvoiceStatusID
           ' it.
           Dim ProcStarted = DateTime.Now.Ticks
 
+          ' A fresh builder holds only this call's server messages. It must exist before the
+          ' handler can fire.
+          _infoMessage = New StringBuilder
           Try
 
             If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -67,9 +70,6 @@ Namespace Silos.SalesOrderLine_SalesOrderLineInvoiceStatusID
 
 
 
-            ' A fresh builder holds only this call's server messages. It must exist before the
-            ' handler can fire.
-            _infoMessage = New StringBuilder
             AddHandler cmdProcess.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
             cmdProcess.ExecuteNonQuery()

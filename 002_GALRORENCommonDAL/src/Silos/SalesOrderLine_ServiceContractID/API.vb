@@ -274,6 +274,7 @@ Public Class API
             Dim methodCmd As New SqlCommand
             Dim procStartTime As Long = Date.Now.Ticks
 
+            _infoMessage = New Text.StringBuilder
             Try
 
                 If Not methodConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(methodConn.ConnectionError)
@@ -285,7 +286,6 @@ Public Class API
 
                 methodCmd.Parameters.AddRange(procParams.ToArray)
 
-                _infoMessage = New Text.StringBuilder
                 ' The handler is attached after the connection opens and before the procedure
                 ' runs, so messages raised during execution are collected.
                 AddHandler methodCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

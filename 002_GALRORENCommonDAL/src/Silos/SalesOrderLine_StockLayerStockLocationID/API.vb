@@ -117,6 +117,9 @@ Optional ScreenStockCageStockLocationID As Integer? = Nothing) As Framework.Proc
 			Dim databaseTimer = Date.Now.Ticks
 
 
+			' A fresh builder is created before the handler is attached, so Information holds
+			' only messages raised by this call.
+			_infoMessage = New Text.StringBuilder
 			Try
 				If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 					Throw New Exception(conn.ConnectionError)
@@ -128,9 +131,6 @@ Optional ScreenStockCageStockLocationID As Integer? = Nothing) As Framework.Proc
 				cmd.CommandText = procResult.ProcName
 				cmd.Parameters.AddRange(paramList.ToArray)
 
-				' A fresh builder is created before the handler is attached, so Information holds
-				' only messages raised by this call.
-				_infoMessage = New Text.StringBuilder
 				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 				cmd.ExecuteNonQuery()

@@ -94,6 +94,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
                 ' time.
                 Dim commandTickCount = Date.Now.Ticks
 
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -108,7 +109,6 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
                     command.Parameters.AddRange(params.ToArray)
 
                     'Mirage InfoMesage
-                    _infoMessage = New Text.StringBuilder
                     ' Attached after the open, so only messages raised while the procedure runs
                     ' are collected. Each call starts a fresh builder.
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
@@ -130,8 +130,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
                 Catch ex As Exception
                     proc.Finalise(Frontend_Guid, commandTickCount,, ex)
                 Finally
-                    ' If the open fails, no new builder is made for this call, so Information is
-                    ' Nothing or still holds the previous call's messages.
+                    ' If the open fails, this is the empty builder made for this call.
                     proc.Information = _infoMessage
                     ' The handler hangs on the connection, not the command, so it must be detached
                     ' here. The Nothing check covers a failed open, where no connection was ever

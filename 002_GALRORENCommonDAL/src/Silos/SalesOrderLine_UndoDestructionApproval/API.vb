@@ -55,6 +55,7 @@ Public Class API
             ' Taken before the connection opens, so the recorded duration includes connecting.
             Dim startTicks = Date.Now.Ticks
 
+            _infoMessage = New StringBuilder
             Try
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     ' Open failures are thrown here so the catch blocks below record them in the
@@ -69,7 +70,6 @@ Public Class API
 
                 sqlCommand.Parameters.AddRange(spParameters.ToArray)
 
-                _infoMessage = New StringBuilder
                 AddHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage         ' capture Print details
 
                 sqlCommand.ExecuteNonQuery()

@@ -77,6 +77,7 @@ Public Class API
         Dim sqlCmd As New SqlCommand
         ' Taken before the connection opens, so the logged duration includes connect time.
         Dim dateTicks As Long = Date.Now.Ticks 'used for logging start time
+        _infoMessage = New StringBuilder
         Try
           ' A failed open falls into the general Exception catch and is reported in the result.
           If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
@@ -86,7 +87,6 @@ Public Class API
           sqlCmd.CommandText = result.ProcName
           sqlCmd.Parameters.AddRange(parameterList.ToArray)
 
-          _infoMessage = New StringBuilder
           ' Attached before execution so messages raised during the procedure are captured.
           AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 

@@ -65,6 +65,9 @@ Public Class API
                 'create logging
                 logID = DateTime.Now.Ticks
 
+                ' A new buffer for each call keeps messages from an earlier run out of this
+                ' result.
+                _infoMessage = New System.Text.StringBuilder
                 ' Connection and execution failures are recorded in the result rather than
                 ' rethrown, so callers must inspect the returned ProcResult.
                 Try
@@ -85,9 +88,6 @@ Public Class API
 
                     cmd.Parameters.AddRange(sqlParams.ToArray)
 
-                    ' A new buffer for each call keeps messages from an earlier run out of this
-                    ' result.
-                    _infoMessage = New System.Text.StringBuilder
                     ' Attached before executing so server messages raised during the procedure are
                     ' captured.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

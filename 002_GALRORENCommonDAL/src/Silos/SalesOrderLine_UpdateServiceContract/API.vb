@@ -74,6 +74,7 @@ Namespace Silos.SalesOrderLine_UpdateServiceContract
                 ' Taken before the connection opens, so the recorded timing includes connect time.
                 Dim dbStart As Long = DateTime.Now.Ticks
 
+                _infoMessage = New StringBuilder
                 Try
 
                     If Not _conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -89,7 +90,6 @@ Namespace Silos.SalesOrderLine_UpdateServiceContract
                     sqlCmd.CommandText = result.ProcName
                     sqlCmd.Parameters.AddRange(parameters.ToArray)
 
-                    _infoMessage = New StringBuilder
                     ' Server messages are collected only while this call runs. The handler is
                     ' removed again in Finally.
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -51,6 +51,9 @@ Public Class API
             Dim objConnection As New Framework.Connection
             Dim objCommand As New SqlCommand
             Dim lngLoadBegin As Long = DateTime.Now.Ticks
+            ' Reset on every call, before the handler is attached, so Information holds only
+            ' this call's server messages.
+            _infoMessage = New Text.StringBuilder
             Try
                 ' OpenConn reports failure by returning False, so this throw sends ConnectionError
                 ' into the general catch below.
@@ -61,9 +64,6 @@ Public Class API
                 objCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20481)
                 objCommand.CommandText = objProcResult.ProcName
                 objCommand.Parameters.AddRange(arrParameters.ToArray)
-                ' Reset on every call, before the handler is attached, so Information holds only
-                ' this call's server messages.
-                _infoMessage = New Text.StringBuilder
                 AddHandler objCommand.Connection.InfoMessage, New SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)
                 objCommand.ExecuteNonQuery()
                 'Save to cache expiry

@@ -58,6 +58,7 @@ Namespace Silos.SalesOrderMode_Overnight
         Dim cmd As New SqlCommand
         Dim RunOnDate As Long = Date.Now.Ticks
 
+        _infoMessage = New StringBuilder
         Try
 
           If Not db.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(db.ConnectionError)
@@ -71,7 +72,6 @@ Namespace Silos.SalesOrderMode_Overnight
           cmd.CommandText = procResult.ProcName
           cmd.Parameters.AddRange(_ProcParams.ToArray)
 
-          _infoMessage = New StringBuilder
           ' This must be attached before ExecuteNonQuery, or messages printed while the procedure
           ' runs are lost.
           AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

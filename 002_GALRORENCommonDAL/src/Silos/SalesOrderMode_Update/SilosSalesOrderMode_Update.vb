@@ -74,6 +74,8 @@ Namespace Silos.SalesOrderMode_Update
                 Dim cmd As New SqlClient.SqlCommand
                 Dim stopWatchCurrentTime As Long = Date.Now.Ticks
 
+                ' Clear prior information.
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     If Not dbCon.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -94,10 +96,6 @@ Namespace Silos.SalesOrderMode_Update
                     ' Add the parameters to the procedure.
 
                     cmd.Parameters.AddRange(SQLParameters.ToArray)
-
-                    ' Clear prior information.
-
-                    _infoMessage = New Text.StringBuilder
 
                     ' Collect the information messages returned by the procedure.
 
@@ -129,8 +127,7 @@ Namespace Silos.SalesOrderMode_Update
 
                 Finally
 
-                    ' If the connection never opened, _infoMessage was not reset in this call. It
-                    ' then holds the previous call's builder, or Nothing on the first call.
+                    ' If the connection never opened, _infoMessage is the empty builder made for this call.
                     ProcResult.Information = _infoMessage
                     ' Connection is still Nothing when the open failed before it was assigned, so
                     ' there is no handler to remove.

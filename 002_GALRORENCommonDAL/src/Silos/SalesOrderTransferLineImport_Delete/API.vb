@@ -74,6 +74,7 @@ Namespace Silos.SalesOrderTransferLineImport_Delete
                 ' includes connect time.
                 Dim Timer As Long = System.DateTime.Now.Ticks
 
+                _infoMessage = New StringBuilder
                 'open a connection to the db
                 Try
                     If Not Conn.OpenConn(_appDbCredentials.Server, _
@@ -89,7 +90,6 @@ Namespace Silos.SalesOrderTransferLineImport_Delete
                     Cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18744)
                     Cmd.CommandText = ProcResult.ProcName
                     Cmd.Parameters.AddRange(Parameters.ToArray)
-                    _infoMessage = New StringBuilder
 
                     ' Attached before the call so that PRINT and low-severity messages from the
                     ' procedure are collected in _infoMessage. It is removed again in Finally.

@@ -69,6 +69,8 @@ Namespace Silos.SalesOrderTransferLineImport_DeleteInvalid
                 Dim cmd As New SqlClient.SqlCommand
                 Dim stopWatchCurrentTime As Long = Date.Now.Ticks
 
+                ' Clear prior information.
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     If Not dbCon.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -89,10 +91,6 @@ Namespace Silos.SalesOrderTransferLineImport_DeleteInvalid
                     ' Add the parameters to the procedure.
 
                     cmd.Parameters.AddRange(SQLParameters.ToArray)
-
-                    ' Clear prior information.
-
-                    _infoMessage = New Text.StringBuilder
 
                     ' Collect the information messages returned by the procedure.
 
@@ -123,8 +121,7 @@ Namespace Silos.SalesOrderTransferLineImport_DeleteInvalid
 
                 Finally
 
-                    ' After a failed open, this is the previous call's builder, or Nothing on the
-                    ' first call.
+                    ' After a failed open, this is the empty builder made for this call.
                     ProcResult.Information = _infoMessage
                     ' Connection is Nothing if the open failed before it was assigned.
                     If cmd.Connection IsNot Nothing Then RemoveHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

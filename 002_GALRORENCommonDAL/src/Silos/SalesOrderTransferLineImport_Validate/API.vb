@@ -73,6 +73,7 @@ Namespace Silos.SalesOrderTransferLineImport_Validate
                 ' Timing starts before the connection opens, so connect time is included.
                 Dim Timer As Long = System.DateTime.Now.Ticks
 
+                _infoMessage = New StringBuilder
                 'open a connection to the db
                 Try
                     If Not Conn.OpenConn(_appDbCredentials.Server, _
@@ -88,7 +89,6 @@ Namespace Silos.SalesOrderTransferLineImport_Validate
                     Cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18746)
                     Cmd.CommandText = ProcResult.ProcName
                     Cmd.Parameters.AddRange(Parameters.ToArray)
-                    _infoMessage = New StringBuilder
 
                     ' Collects server info messages raised during validation. The handler is
                     ' detached in Finally.

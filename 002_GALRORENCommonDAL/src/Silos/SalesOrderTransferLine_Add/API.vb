@@ -56,6 +56,7 @@ Public Class API
         ' Taken before the connection opens, so the recorded time includes connecting. Ticks are
         ' 100 ns, so 10,000,000 ticks is one second.
         Dim executeStart As Long = DateTime.Now.Ticks
+        _infoMessage = New System.Text.StringBuilder()
         Try
           If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
             Throw New Exception(connection.ConnectionError)
@@ -67,7 +68,6 @@ Public Class API
           command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(18752)
           command.CommandText = proc.ProcName
           command.Parameters.AddRange(params.ToArray)
-          _infoMessage = New System.Text.StringBuilder()
           AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
           command.ExecuteNonQuery()
           If Not Common.Helpers.APSV.IsWeb Then

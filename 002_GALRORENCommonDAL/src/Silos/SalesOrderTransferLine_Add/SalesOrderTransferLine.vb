@@ -68,6 +68,8 @@ Public Class API
         Dim _command As New SqlClient.SqlCommand
         Dim _commandExecutionStart As Long = DateTime.Now.Ticks
 
+        ' A new buffer per call, so the result only carries messages raised during this command.
+        _infoMessage = New Text.StringBuilder
         Try
 
           ' A failed open is turned into an exception so the general catch records ConnectionError
@@ -84,8 +86,6 @@ Public Class API
           _command.CommandText = _procResult.ProcName
           _command.Parameters.AddRange(_spParams.ToArray)
 
-          ' A new buffer per call, so the result only carries messages raised during this command.
-          _infoMessage = New Text.StringBuilder
           AddHandler _command.Connection.InfoMessage, AddressOf Proc_InfoMessage
           _command.ExecuteNonQuery()
           ' Only the non-web process records this expiry.
@@ -228,6 +228,7 @@ Public Class API
         Dim _command As New SqlClient.SqlCommand
         Dim _commandExecutionStart As Long = DateTime.Now.Ticks
 
+        _infoMessage = New Text.StringBuilder
         Try
 
           If _conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
@@ -241,7 +242,6 @@ Public Class API
           _command.CommandText = _procResult.ProcName
           _command.Parameters.AddRange(_spParams.ToArray)
 
-          _infoMessage = New Text.StringBuilder
           AddHandler _command.Connection.InfoMessage, AddressOf Proc_InfoMessage
           _command.ExecuteNonQuery()
           If Not APSV.IsWeb Then APSV.DataLayer.DBWebCacheExpiry.Save(18751)

@@ -82,6 +82,7 @@ Partial Public Class API
 			' Taken before the connection opens, so the reported DAL duration includes connect
 			' time.
 			DALStartTicks = Date.Now().Ticks
+			_infoMessage = New StringBuilder()
 			Try
 
 				' Open the connection.
@@ -100,7 +101,6 @@ Partial Public Class API
 				Command.Parameters.AddRange(Parameters.ToArray)
 
 				' Create the information message event handler.
-				_infoMessage = New StringBuilder()
 				' Attached before execution so that messages the server sends while the procedure
 				' runs are collected.
 				AddHandler Command.Connection.InfoMessage, AddressOf Proc_InfoMessage

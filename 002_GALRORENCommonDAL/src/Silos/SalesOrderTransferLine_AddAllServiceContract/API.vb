@@ -82,6 +82,9 @@ Public Class API
         ' Taken before the connection opens, so the recorded time includes connecting. Ticks are
         ' 100 ns, so 10,000,000 ticks is one second.
         Dim executeStart As Long = DateTime.Now.Ticks
+        ' Recreated for each run, so messages from an earlier call on this instance are not
+        ' carried into this result.
+        _infoMessage = New System.Text.StringBuilder()
         Try
           If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
             Throw New Exception(connection.ConnectionError)
@@ -93,9 +96,6 @@ Public Class API
           command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19076)
           command.CommandText = proc.ProcName
           command.Parameters.AddRange(params.ToArray)
-          ' Recreated for each run, so messages from an earlier call on this instance are not
-          ' carried into this result.
-          _infoMessage = New System.Text.StringBuilder()
           AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
           command.ExecuteNonQuery()
           ' Saved only after the procedure returns without error and only outside the web host.

@@ -81,6 +81,9 @@ Namespace Silos.SalesOrderTransferLine_ServiceContractID
         Dim cmd As New SqlClient.SqlCommand
         Dim startTicks As Long = DateTime.Now.Ticks
 
+        ' A fresh builder per call stops messages from an earlier run carrying over. The handler
+        ' is attached before ExecuteNonQuery so every server message is captured.
+        _infoMessage = New Text.StringBuilder
         Try
 
           If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
@@ -93,9 +96,6 @@ Namespace Silos.SalesOrderTransferLine_ServiceContractID
           cmd.CommandText = procResult.ProcName
           cmd.Parameters.AddRange([Parameters].ToArray)
 
-          ' A fresh builder per call stops messages from an earlier run carrying over. The handler
-          ' is attached before ExecuteNonQuery so every server message is captured.
-          _infoMessage = New Text.StringBuilder
           AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
           cmd.ExecuteNonQuery()

@@ -90,6 +90,9 @@ Namespace Silos.SalesOrder_CalcTotals
         Dim conn As New Connection
         Dim saveCmd As New SqlCommand
         Dim procStart As Long = Date.Now.Ticks
+        ' A new buffer is made for each run, so Information holds only the messages from this
+        ' execution.
+        _infoMessage = New Text.StringBuilder
         Try
           If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
             Throw New Exception(conn.ConnectionError)
@@ -101,9 +104,6 @@ Namespace Silos.SalesOrder_CalcTotals
           saveCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16318)
           saveCmd.CommandText = result.ProcName
           saveCmd.Parameters.AddRange(sqlParams.ToArray())
-          ' A new buffer is made for each run, so Information holds only the messages from this
-          ' execution.
-          _infoMessage = New Text.StringBuilder
           ' Server info and print messages from the procedure are collected while it runs.
           AddHandler saveCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
           saveCmd.ExecuteNonQuery()

@@ -46,6 +46,9 @@ Namespace Silos.SalesOrder_CheckIn
                 ' Taken before the connection opens, so the measured time includes connecting.
                 Dim startTicks = Date.Now.Ticks
 
+                ' A fresh builder for each call, created before the handler is attached, so
+                ' Information carries only this run's server messages.
+                _infoMessage = New StringBuilder
                 Try
                     If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(connection.ConnectionError)
@@ -59,9 +62,6 @@ Namespace Silos.SalesOrder_CheckIn
                         .Parameters.AddRange(parameters.ToArray)
                     End With
 
-                    ' A fresh builder for each call, created before the handler is attached, so
-                    ' Information carries only this run's server messages.
-                    _infoMessage = New StringBuilder
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     command.ExecuteNonQuery()
 

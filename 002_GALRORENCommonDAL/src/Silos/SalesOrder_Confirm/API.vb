@@ -47,6 +47,8 @@ Public Class API
             ' Taken before the connection opens, so the recorded timing includes connection time.
             Dim startTicks As Long = Date.Now.Ticks
 
+            ' A new builder for each run keeps messages from earlier calls out of this result.
+            _infoMessage = New StringBuilder
             Try
                 If SQLConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                     Throw New Exception(SQLConnection.ConnectionError)
@@ -57,8 +59,6 @@ Public Class API
                 sqlCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16320)
                 sqlCommand.CommandText = oProcResult.ProcName
                 sqlCommand.Parameters.AddRange(sqlParameters.ToArray)
-                ' A new builder for each run keeps messages from earlier calls out of this result.
-                _infoMessage = New StringBuilder
                 AddHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                 sqlCommand.ExecuteNonQuery()

@@ -64,6 +64,9 @@ Public Class API
         Dim oConn As New Connection
         Dim command As New SqlCommand
         Dim procStartTime As Long = Date.Now.Ticks
+        ' A fresh buffer per call collects the server's informational messages, such as PRINT
+        ' output, raised during execution.
+        _infoMessage = New Text.StringBuilder
         Try
             If Not oConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName,
                                   _appDbCredentials.Password) Then
@@ -75,9 +78,6 @@ Public Class API
             command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16301)
             command.CommandText = oProcResult.ProcName
             command.Parameters.AddRange(parameters.ToArray())
-            ' A fresh buffer per call collects the server's informational messages, such as PRINT
-            ' output, raised during execution.
-            _infoMessage = New Text.StringBuilder
             AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
             command.ExecuteNonQuery()
 

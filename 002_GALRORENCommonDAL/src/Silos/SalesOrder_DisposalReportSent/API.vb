@@ -57,6 +57,7 @@ Public Class API
 
             ' Timing starts before the connection opens, so the measured time includes connecting.
             Dim startTicks As Long = DateTime.Now.Ticks
+            _infoMessage = New Text.StringBuilder
             Try
                 '// Open connection
                 If Not Connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -77,7 +78,6 @@ Public Class API
                 End With
 
                 '// Execute command
-                _infoMessage = New Text.StringBuilder
                 ' Attach the handler before executing so every server info message raised during
                 ' the call is collected. The builder is replaced on each call, so it only holds
                 ' this call's messages.

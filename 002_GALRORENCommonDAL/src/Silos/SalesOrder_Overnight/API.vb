@@ -41,6 +41,9 @@ Namespace Silos.SalesOrder_Overnight
         Dim cmd As New SqlCommand
 
         Dim startTick As Long = DateTime.Now.Ticks
+        ' A fresh builder per run keeps earlier runs' messages out. The handler is attached
+        ' before execution so server messages raised during it are captured.
+        _infoMessage = New Text.StringBuilder
         Try
 
           If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -53,9 +56,6 @@ Namespace Silos.SalesOrder_Overnight
               .CommandText = result.ProcName
               .Parameters.AddRange(parameters.ToArray)
 
-              ' A fresh builder per run keeps earlier runs' messages out. The handler is attached
-              ' before execution so server messages raised during it are captured.
-              _infoMessage = New Text.StringBuilder
               AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage
               .ExecuteNonQuery()
             End With

@@ -37,6 +37,7 @@ Namespace Silos.SalesOrder_Refresh
                 Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
                 Dim DBConn As New DAL.Framework.Connection, DBComm As New SqlClient.SqlCommand
                 Dim startTime As Long = DateTime.Now.Ticks
+                _infoMessage = New Text.StringBuilder()
                 Try
                     If DBConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(DBConn.ConnectionError)
                     DBComm.Connection = DBConn.Conn
@@ -45,7 +46,6 @@ Namespace Silos.SalesOrder_Refresh
                     DBComm.CommandText = procResult.ProcName
                     DBComm.Parameters.AddRange(Parameters.ToArray)
 
-                    _infoMessage = New Text.StringBuilder()
                     AddHandler DBComm.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     DBComm.ExecuteNonQuery()

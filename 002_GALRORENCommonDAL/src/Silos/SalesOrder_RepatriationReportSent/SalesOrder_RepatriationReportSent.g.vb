@@ -39,6 +39,7 @@ Namespace Silos.SalesOrder_RepatriationReportSent
                 Common.Helpers.APSV.ShowDALHourGlass?.Invoke()
                 Dim DBConn As New DAL.Framework.Connection, DBComm As New SqlClient.SqlCommand
                 Dim startTime As Long = DateTime.Now.Ticks
+                _infoMessage = New Text.StringBuilder()
                 Try
                     If DBConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(DBConn.ConnectionError)
                     DBComm.Connection = DBConn.Conn
@@ -47,7 +48,6 @@ Namespace Silos.SalesOrder_RepatriationReportSent
                     DBComm.CommandText = procResult.ProcName
                     DBComm.Parameters.AddRange(Parameters.ToArray)
 
-                    _infoMessage = New Text.StringBuilder()
                     AddHandler DBComm.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     DBComm.ExecuteNonQuery()

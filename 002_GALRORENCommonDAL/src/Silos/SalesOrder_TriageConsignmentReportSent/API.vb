@@ -52,6 +52,7 @@ Public Class API
             Dim cmd As New SqlCommand
             ' Start ticks, passed to Finalise to time the call.
             Dim t As Long = DateTime.Now.Ticks
+            _infoMessage = New StringBuilder
             Try
                 'open conn
                 If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
@@ -66,7 +67,6 @@ Public Class API
                 cmd.CommandText = p.ProcName
                 cmd.Parameters.AddRange(sqlParameters.ToArray)
                     'execute query
-                    _infoMessage = New StringBuilder
                     ' Server messages are collected into _infoMessage during the call and returned
                     ' in p.Information.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

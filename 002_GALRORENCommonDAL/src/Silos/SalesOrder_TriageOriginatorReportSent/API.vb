@@ -44,6 +44,8 @@ Namespace Silos.SalesOrder_TriageOriginatorReportSent
         ' Taken before the connection opens, so the recorded timing includes connecting.
         Dim StartTick As Long = DateTime.Now.Ticks
 
+        'variable to store PRINT statement output
+        _infoMessage = New StringBuilder
         Try
           'open a connection to the configured Application database
           If q.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
@@ -62,8 +64,6 @@ Namespace Silos.SalesOrder_TriageOriginatorReportSent
           'add params
           cmd.Parameters.AddRange(paramList.ToArray)
 
-          'variable to store PRINT statement output
-          _infoMessage = New StringBuilder
           AddHandler cmd.Connection.InfoMessage, New SqlClient.SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)
 
           'run the proc

@@ -62,6 +62,9 @@ Namespace Silos.ServiceContractItemImport_DeleteInvalid
                 ' fails.
                 Dim SQLCommand As New SqlClient.SqlCommand
                 Dim startTimeTicks As Long = DateTime.Now.Ticks
+                ' A new builder for each run, so messages from a run do not carry into the
+                ' next one.
+                _infoMessage = New StringBuilder
                 Try
                     If Not openConnection.OpenConn(_appDbCredentials.Server,
                                                    _appDbCredentials.Database,
@@ -81,9 +84,6 @@ Namespace Silos.ServiceContractItemImport_DeleteInvalid
                     SQLCommand.CommandText = procResult.ProcName
                     SQLCommand.Parameters.AddRange(ParameterList.ToArray)
 
-                    ' A new builder for each run, so messages from a run do not carry into the
-                    ' next one.
-                    _infoMessage = New StringBuilder
                     ' Attached before execution so messages raised during the procedure are
                     ' captured. It is detached in Finally.
                     AddHandler SQLCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -59,6 +59,8 @@ Public Class API
       Dim cmd As New SqlCommand
       Dim StartTicks As Long = DateTime.Now.Ticks
 
+      'Reinitialise the _infoMessage StringBuilder for each ProcResult.
+      _infoMessage = New StringBuilder
       Try
         ' A failed open becomes an exception, so the result carries ConnectionError through the
         ' general Catch.
@@ -73,8 +75,6 @@ Public Class API
         cmd.Parameters.AddRange(parameters.ToArray)
 
         'Info Message handler...
-        'Reinitialise the _infoMessage StringBuilder for each ProcResult.
-        _infoMessage = New StringBuilder
         AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
         ' Unlike the delete and commit runs, nothing is saved to DBWebCacheExpiry after success.

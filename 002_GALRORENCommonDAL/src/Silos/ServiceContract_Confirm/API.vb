@@ -55,6 +55,7 @@ Namespace Silos.ServiceContract_Confirm
                 ' open.
                 Dim startTicks As Long = Date.Now.Ticks
 
+                _infoMessage = New StringBuilder
                 Try
 
                     'Always reinstate custom timeout setting
@@ -72,7 +73,6 @@ Namespace Silos.ServiceContract_Confirm
                     sqlCmd.Parameters.AddRange(Parameters.ToArray)
 
                     'Add the event
-                    _infoMessage = New StringBuilder
                     ' The handler is attached to the connection, not the command, so it is removed
                     ' in Finally before the connection is closed.
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -56,6 +56,7 @@ Namespace Silos.ServiceContract_UpdateAssetType
                 ' is 100 ns, so 2 s is 20,000,000 ticks.
                 Dim dtStart As Long = Now.Ticks
 
+                _infoMessage = New StringBuilder
                 Try
                     If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                         ' Thrown so the catch below records the connection failure in the result
@@ -70,7 +71,6 @@ Namespace Silos.ServiceContract_UpdateAssetType
                     command.CommandText = procResult.ProcName
                     command.Parameters.AddRange(params.ToArray)
 
-                    _infoMessage = New StringBuilder
                     ' Attached before execution so server messages raised during the procedure are
                     ' collected.
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -61,6 +61,7 @@ Namespace Silos.ServiceItem_Copy
 				Dim cmd As New SqlCommand
 				Dim mark As Long = Date.Now.Ticks
 
+				_infoMessage = New StringBuilder
 				Try
 
 					If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -77,8 +78,7 @@ Namespace Silos.ServiceItem_Copy
 					cmd.Parameters.AddRange(SQLParameters.ToArray)
 
 					'enable connection to trap the info messages.
-					_infoMessage = New StringBuilder
-					' The builder is reset just before attaching, so Information holds only this
+					' The builder is reset before the connection opens, so Information holds only this
 					' call's server messages.
 					AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 

@@ -88,6 +88,9 @@ Public Class API
             Dim conn As New Connection
             Dim command As New SqlCommand
             Dim startTime As Long = DateTime.Now.Ticks
+            ' A fresh buffer on each call keeps messages from an earlier run out of this
+            ' result.
+            _infoMessage = New StringBuilder
             Try
                 If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(conn.ConnectionError)
                 command.Connection = conn.Conn
@@ -95,9 +98,6 @@ Public Class API
                 command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16303)
                 command.CommandText = procRes.ProcName
                 command.Parameters.AddRange(sqlParameters.ToArray)
-                ' A fresh buffer on each call keeps messages from an earlier run out of this
-                ' result.
-                _infoMessage = New StringBuilder
                 ' Collects informational messages the server raises while the procedure runs. They
                 ' are returned through procRes.Information.
                 AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

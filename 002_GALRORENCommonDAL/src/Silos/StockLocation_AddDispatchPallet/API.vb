@@ -90,6 +90,9 @@ Public Class API
             ' The start time in ticks is given to Finalise on every outcome.
             Dim sqlStart As Long = Date.Now.Ticks
 
+            ' A new buffer is made for each call, so messages from earlier calls are not
+            ' carried over.
+            _infoMessage = New StringBuilder
             Try
 
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -101,10 +104,6 @@ Public Class API
                 cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20621)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
-
-                ' A new buffer is made for each call, so messages from earlier calls are not
-                ' carried over.
-                _infoMessage = New StringBuilder
 
                 ' Attached before execution so that messages raised while the procedure runs are
                 ' captured.

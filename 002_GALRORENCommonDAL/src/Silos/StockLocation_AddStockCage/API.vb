@@ -75,6 +75,9 @@ Namespace Silos.StockLocation_AddStockCage
                 Dim dbCommand As New SqlCommand
                 ' Timing starts before the connection opens, so it includes connection time.
                 executionTime = Date.Now.Ticks
+                ' A fresh buffer before the handler is attached keeps only this execution's
+                ' messages.
+                _infoMessage = New StringBuilder
                 Try
                     If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         ' A failed open is rethrown here so the general Catch records it through
@@ -86,9 +89,6 @@ Namespace Silos.StockLocation_AddStockCage
                     dbCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20467)
                     dbCommand.CommandText = result.ProcName
                     dbCommand.Parameters.AddRange(parameters.ToArray)
-                    ' A fresh buffer before the handler is attached keeps only this execution's
-                    ' messages.
-                    _infoMessage = New StringBuilder
                     AddHandler dbCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     dbCommand.ExecuteNonQuery()
                     ' The output is read under the "@"-prefixed name; a DBNull result becomes

@@ -39,6 +39,8 @@ Public Class API
       Using conn As New Connection
         Dim cmd As New Microsoft.Data.SqlClient.SqlCommand
         Dim msStart As Long = Date.Now.Ticks
+        ' A fresh builder per call keeps server messages from earlier calls out of this result.
+        _infoMessage = New Text.StringBuilder 'capture this
         Try
           ' A failed open is raised here so the general handler below records it in the result.
           If (conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False) Then Throw New Exception(conn.ConnectionError)
@@ -49,8 +51,6 @@ Public Class API
 
           cmd.CommandText = Result.ProcName
           cmd.Parameters.AddRange(params.ToArray())
-          ' A fresh builder per call keeps server messages from earlier calls out of this result.
-          _infoMessage = New Text.StringBuilder 'capture this
           AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
           cmd.ExecuteNonQuery()
           ' Only after the procedure succeeds, and only outside the web host.

@@ -79,6 +79,9 @@ Namespace Silos.StockLocation_BatchAddHandlingUnit
                 ' Taken before the connection opens, so the recorded time includes opening it.
                 Dim startTicks = Date.Now.Ticks
 
+                ' A fresh buffer on each call, so server messages from an earlier call are
+                ' not carried into this result.
+                _infoMessage = New Text.StringBuilder
                 Try
                     If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         command.Connection = conn.Conn
@@ -88,9 +91,6 @@ Namespace Silos.StockLocation_BatchAddHandlingUnit
                         command.Parameters.AddRange(parameters.ToArray)
 
 
-                        ' A fresh buffer on each call, so server messages from an earlier call are
-                        ' not carried into this result.
-                        _infoMessage = New Text.StringBuilder
                         AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 

@@ -77,6 +77,9 @@ Public Class API
             Dim cmd As SqlCommand = New SqlCommand()
             Dim start As Long = Date.Now.Ticks
 
+            ' A fresh builder per execution, so the returned text holds only this call's
+            ' messages.
+            _infoMessage = New System.Text.StringBuilder
             Try
 
                 If Not conn.OpenConn(_appDbCredentials.Server,
@@ -94,10 +97,6 @@ Public Class API
                 cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20622)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
-
-                ' A fresh builder per execution, so the returned text holds only this call's
-                ' messages.
-                _infoMessage = New System.Text.StringBuilder
 
                 ' Must be attached before ExecuteNonQuery, or messages raised while the procedure
                 ' runs are lost.

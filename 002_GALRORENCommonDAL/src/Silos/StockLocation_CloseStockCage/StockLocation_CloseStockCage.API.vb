@@ -64,6 +64,9 @@ Public Class API
 				Dim cmd As New Microsoft.Data.SqlClient.SqlCommand
 				Dim startTicks As Long = DateTime.Now.Ticks
 
+				' A new builder for each call keeps messages from an earlier run out of this
+				' result. It must exist before the handler is attached.
+				_infoMessage = New System.Text.StringBuilder
 				Try
 					If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database,
 														_appDbCredentials.UserName, _appDbCredentials.Password) Then
@@ -79,9 +82,6 @@ Public Class API
 
 					cmd.Parameters.AddRange(params.ToArray)
 
-					' A new builder for each call keeps messages from an earlier run out of this
-					' result. It must exist before the handler is attached.
-					_infoMessage = New System.Text.StringBuilder
 					AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 					cmd.ExecuteNonQuery()

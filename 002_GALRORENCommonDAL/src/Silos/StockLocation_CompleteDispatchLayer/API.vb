@@ -57,6 +57,9 @@ Public Class API
             Dim SQLCommand As New SqlCommand
 
             Dim lExecutionStartTicks = Date.Now.Ticks
+            ' The handler writes to this field, so a fresh builder per call keeps earlier
+            ' calls' messages out of this result.
+            _infoMessage = New StringBuilder
             Try
                 If Not DALConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     ' An open failure becomes a general Exception, which the second Catch records
@@ -70,9 +73,6 @@ Public Class API
                 SQLCommand.CommandText = procResult.ProcName
                 SQLCommand.Parameters.AddRange(parameters.ToArray)
 
-                ' The handler writes to this field, so a fresh builder per call keeps earlier
-                ' calls' messages out of this result.
-                _infoMessage = New StringBuilder
                 AddHandler SQLCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                 SQLCommand.ExecuteNonQuery()

@@ -75,6 +75,9 @@ Namespace Silos.StockLocation_CompleteDispatchPallet
                 ' connection time.
                 Dim queryStart As Long = DateTime.Now.Ticks
 
+                ' Reset on each call so Information holds only messages raised during this
+                ' run.
+                _infoMessage = New StringBuilder
                 Try
                     'Try and opens connection; will throw an exception if it fails
                     If Not Conn.OpenConn(_appDbCredentials.Server,
@@ -93,9 +96,6 @@ Namespace Silos.StockLocation_CompleteDispatchPallet
                     Cmd.CommandText = pResult.ProcName
                     Cmd.Parameters.AddRange(pList.ToArray)
 
-                    ' Reset on each call so Information holds only messages raised during this
-                    ' run.
-                    _infoMessage = New StringBuilder
                     AddHandler Cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     'Call the SP
                     Cmd.ExecuteNonQuery()

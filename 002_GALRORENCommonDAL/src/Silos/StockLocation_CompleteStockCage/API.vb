@@ -54,6 +54,9 @@ Public Class API
 			Dim conn As New Connection
 			Dim cmd As New SqlCommand
 			Dim thisStartTicks As Long = DateTime.Now.Ticks
+			' A fresh buffer per call; server messages from an earlier run are not carried
+			' over.
+			_infoMessage = New StringBuilder
 			Try
 				' A failed open is thrown here so the general handler below records it in the
 				' result instead of leaving this method.
@@ -64,9 +67,6 @@ Public Class API
 				cmd.CommandText = result.ProcName
 				cmd.Parameters.AddRange(prms.ToArray)
 
-				' A fresh buffer per call; server messages from an earlier run are not carried
-				' over.
-				_infoMessage = New StringBuilder
 				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 				cmd.ExecuteNonQuery()

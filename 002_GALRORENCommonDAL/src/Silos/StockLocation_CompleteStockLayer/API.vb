@@ -60,6 +60,7 @@ Namespace Silos.StockLocation_CompleteStockLayer
                 'Start timing
                 Dim startTicks As Long = Date.Now.Ticks
 
+                _infoMessage = New StringBuilder
                 ' Failures here are recorded in the result instead of thrown. SqlException is
                 ' caught first so it goes to its own slot in Finalise.
                 Try
@@ -75,7 +76,6 @@ Namespace Silos.StockLocation_CompleteStockLayer
                     command.Parameters.AddRange(procParameters.ToArray)
 
                     'Add a hook for info messages
-                    _infoMessage = New StringBuilder
                     ' Attached before the proc runs so that messages raised during execution are
                     ' captured. It is removed in the Finally.
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

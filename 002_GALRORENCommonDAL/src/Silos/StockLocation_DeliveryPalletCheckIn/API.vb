@@ -225,6 +225,8 @@ Namespace Silos.StockLocation_DeliveryPalletCheckIn
                 Dim conn As New Framework.Connection()
                 Dim cmd As New Microsoft.Data.SqlClient.SqlCommand
                 Dim StartTicks As Long = Date.Now.Ticks
+                ' A fresh buffer for each run keeps earlier runs' messages out of this result.
+                _infoMessage = New StringBuilder()
                 Try
                     If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         Throw New Exception(conn.ConnectionError)
@@ -235,8 +237,6 @@ Namespace Silos.StockLocation_DeliveryPalletCheckIn
                     cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17894)
                     cmd.CommandText = ProcCacheItem.ProcName
                     cmd.Parameters.AddRange(DBParams.ToArray())
-                    ' A fresh buffer for each run keeps earlier runs' messages out of this result.
-                    _infoMessage = New StringBuilder()
                     ' The handler is attached before execution so that server messages raised
                     ' while the procedure runs are collected.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -85,6 +85,8 @@ Public Class API
         Dim dCmd = New SqlCommand
         Dim StartTime As Long = Date.Now.Ticks
 
+        ' A fresh builder per call, so Information holds only this execution's server messages.
+        _infoMessage = New StringBuilder
         Try
           If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
             Throw New Exception(cn.ConnectionError)
@@ -96,8 +98,6 @@ Public Class API
           dCmd.CommandText = cp.ProcName
           dCmd.Parameters.AddRange(cpx.ToArray)
 
-          ' A fresh builder per call, so Information holds only this execution's server messages.
-          _infoMessage = New StringBuilder
           AddHandler dCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
           dCmd.ExecuteNonQuery()
 

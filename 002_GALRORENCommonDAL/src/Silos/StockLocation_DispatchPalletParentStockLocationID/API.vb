@@ -98,6 +98,9 @@ Namespace Silos.StockLocation_DispatchPalletParentStockLocationID
                     Dim _command As New SqlCommand
                     ' Taken before the connection opens, so the elapsed time includes connecting.
                     Dim _startticks As Long = Date.Now.Ticks
+                    ' Built before the handler is attached, so only this call's messages are
+                    ' collected.
+                    _infoMessage = New StringBuilder()
                     Try
                         ' Thrown so the failure is finalised by the general Catch below instead of
                         ' escaping.
@@ -111,9 +114,6 @@ Namespace Silos.StockLocation_DispatchPalletParentStockLocationID
                         _command.CommandText = result.ProcName
                         _command.Parameters.AddRange(oParamList.ToArray)
 
-                        ' Built before the handler is attached, so only this call's messages are
-                        ' collected.
-                        _infoMessage = New StringBuilder()
                         AddHandler _command.Connection.InfoMessage, New SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)
 
                         'Execute the proc

@@ -78,6 +78,7 @@ Partial Public Class API
             ' Start a timer to track execution time
             Dim _startTime As Long = Date.Now.Ticks
 
+            _infoMessage = New Text.StringBuilder
             ' Errors in here are recorded in the ProcResult rather than thrown. SqlException is
             ' caught first and goes into a different Finalise argument. The Linq cache expiry in
             ' Finally runs whether or not the procedure succeeded.
@@ -105,8 +106,7 @@ Partial Public Class API
                 _Command.Parameters.AddRange(_paramList.ToArray)
 
                 'Create an InfoMessage handler
-                _infoMessage = New Text.StringBuilder
-                ' Server messages are gathered into the builder reset just above. The handler is
+                ' Server messages are gathered into the builder reset for this call. The handler is
                 ' removed in Finally so repeated calls do not stack handlers.
                 AddHandler _Command.Connection.InfoMessage, AddressOf Me.Proc_InfoMessage
 

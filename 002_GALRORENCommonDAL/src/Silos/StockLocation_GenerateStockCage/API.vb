@@ -132,6 +132,7 @@ Namespace Silos.StockLocation_GenerateStockCage
 				' The start time gives the run's duration to Finalise; the early returns above
 				' pass Nothing instead.
 				Dim ticksStarted As Long = DateTime.Now.Ticks
+				_infoMessage = New Text.StringBuilder
 				Try
 					' A failed open is rethrown as a general Exception, so the ConnectionError
 					' text ends up in the non-SQL catch.
@@ -144,7 +145,6 @@ Namespace Silos.StockLocation_GenerateStockCage
 					oraCommand.Parameters.AddRange(ls_params.ToArray)
 
 					'capture the info messages from the SP to log error
-					_infoMessage = New Text.StringBuilder
 					AddHandler oraCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
 					oraCommand.ExecuteNonQuery()

@@ -89,6 +89,7 @@ Public Class API
       ' The start ticks let Finalise record how long the call took.
       Dim Start As Long = DateTime.Now.Ticks
 
+      _infoMessage = New StringBuilder
       Try
 
         'open a connection to the database
@@ -112,7 +113,6 @@ Public Class API
         cmd.Parameters.AddRange(lstParam.ToArray)
 
         'Execute the procedure
-        _infoMessage = New StringBuilder
         ' Collects server info messages. The builder is an instance field, so calls sharing this
         ' API also share one message buffer.
         AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

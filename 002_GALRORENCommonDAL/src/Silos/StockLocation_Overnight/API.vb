@@ -58,6 +58,8 @@ Namespace Silos.StockLocation_Overnight
 
                 Dim queryDate = Date.Now.Ticks
 
+                ' Reset on each run so Information holds only this run's messages.
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     If Not cn.OpenConn(_appDbCredentials.Server,
@@ -76,9 +78,6 @@ Namespace Silos.StockLocation_Overnight
                         .CommandText = myProcResult.ProcName
                         .Parameters.AddRange(myParams.ToArray)
                     End With
-
-                    ' Reset on each run so Information holds only this run's messages.
-                    _infoMessage = New Text.StringBuilder
 
                     ' Attached before executing so PRINT and low-severity messages raised during
                     ' the run are captured.

@@ -48,6 +48,9 @@ Public Class API
       Dim d As New Framework.Connection
       Dim cmd As New SqlClient.SqlCommand
       Dim procStart As Int64 = Date.Now.Ticks
+      ' A fresh builder per call, created before the handler is attached, so one call's server
+      ' messages are not mixed with another's.
+      _infoMessage = New Text.StringBuilder
       Try
         'returns false if failure making conn.  meaning the user hasn't provided db connection details, cannot be used
         If d.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
@@ -61,9 +64,6 @@ Public Class API
         cmd.CommandText = procResult.ProcName
         cmd.Parameters.AddRange(p.ToArray)
 
-        ' A fresh builder per call, created before the handler is attached, so one call's server
-        ' messages are not mixed with another's.
-        _infoMessage = New Text.StringBuilder
         AddHandler cmd.Connection.InfoMessage,
           AddressOf Proc_InfoMessage
         cmd.ExecuteNonQuery()

@@ -90,6 +90,7 @@ Public Class API
       Dim d As New Framework.Connection
       Dim cmd As New SqlClient.SqlCommand
       Dim procStart As Int64 = Date.Now.Ticks
+      _infoMessage = New Text.StringBuilder
       Try
         'returns false if failure making conn.  meaning the user hasn't provided db connection details, cannot be used
         If d.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
@@ -104,7 +105,6 @@ Public Class API
         cmd.CommandText = procResult.ProcName
         cmd.Parameters.AddRange(p.ToArray)
 
-        _infoMessage = New Text.StringBuilder
         AddHandler cmd.Connection.InfoMessage,
           AddressOf Proc_InfoMessage
         cmd.ExecuteNonQuery()

@@ -52,6 +52,9 @@ Public Class API
 			Dim dbConnection As New Connection
 			Dim SQLCommand As New SqlCommand
 			Dim procStartTime As Long = Date.Now.Ticks
+			' Reset before the handler is attached, so the server messages from this call
+			' gather here. Proc_InfoMessage appends to this field.
+			_infoMessage = New StringBuilder
 			Try
 				If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 					Throw New Exception(dbConnection.ConnectionError)
@@ -62,9 +65,6 @@ Public Class API
 				SQLCommand.CommandText = procResult.ProcName
 				SQLCommand.Parameters.AddRange(parameters.ToArray())
 
-				' Reset before the handler is attached, so the server messages from this call
-				' gather here. Proc_InfoMessage appends to this field.
-				_infoMessage = New StringBuilder
 				' Hooked before ExecuteNonQuery, because informational messages arrive while the
 				' procedure runs.
 				AddHandler SQLCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -51,6 +51,9 @@ Public Class API
 			Dim dbConnection As New Connection
 			Dim SQLCommand As New SqlCommand
 			Dim procStartTime As Long = Date.Now.Ticks
+			' Reset before the handler is hooked, so the server messages from this run collect
+			' here.
+			_infoMessage = New StringBuilder
 			Try
 				If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 					Throw New Exception(dbConnection.ConnectionError)
@@ -61,9 +64,6 @@ Public Class API
 				SQLCommand.CommandText = procResult.ProcName
 				SQLCommand.Parameters.AddRange(parameters.ToArray())
 
-				' Reset before the handler is hooked, so the server messages from this run collect
-				' here.
-				_infoMessage = New StringBuilder
 				' Hooked before ExecuteNonQuery so that informational messages from the validation
 				' procedure are captured.
 				AddHandler SQLCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

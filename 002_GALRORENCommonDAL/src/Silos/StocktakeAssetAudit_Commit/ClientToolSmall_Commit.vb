@@ -57,6 +57,9 @@ Namespace Silos.StocktakeAssetAudit_Commit
                 Dim cmd As New SqlClient.SqlCommand
                 Dim startTicks = DateTime.Now.Ticks
 
+                ' The buffer is replaced on each call before the handler is attached, so
+                ' messages from an earlier commit are not carried into this result.
+                _infoMessage = New StringBuilder
                 Try
                     If cnn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                         Throw New Exception(cnn.ConnectionError)
@@ -69,9 +72,6 @@ Namespace Silos.StocktakeAssetAudit_Commit
                     cmd.CommandText = r.ProcName
                     cmd.Parameters.AddRange(SQLParameters.ToArray)
 
-                    ' The buffer is replaced on each call before the handler is attached, so
-                    ' messages from an earlier commit are not carried into this result.
-                    _infoMessage = New StringBuilder
                     ' InfoMessage is raised for PRINT output and low-severity server messages,
                     ' which are otherwise not returned by ExecuteNonQuery.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -74,6 +74,9 @@ End Sub
     			' Taken before the connection opens, so the recorded duration includes the time to
     			' connect.
     			Dim lStartTicks As Long = Date.Now.Ticks
+    			' A fresh buffer on each call keeps server messages from earlier runs out of
+    			' this result.
+    			_infoMessage = New StringBuilder()
     			Try
     				 ' Open connection
     				If Not dbc.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbc.ConnectionError)
@@ -82,9 +85,6 @@ End Sub
     				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20779)
     				cmd.CommandText = rslt.ProcName
     				cmd.Parameters.AddRange(pList.ToArray)
-    				' A fresh buffer on each call keeps server messages from earlier runs out of
-    				' this result.
-    				_infoMessage = New StringBuilder()
     				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
     				cmd.ExecuteNonQuery()
     				' Outside web mode, the table's cache expiry is saved only after the procedure

@@ -68,6 +68,9 @@ Namespace Silos.StocktakeStockLocation_HandlingUnit
                 Dim conn As New DAL.Framework.Connection
                 Dim sqlCmd As New SqlCommand
                 Dim startTicks As Long = DateTime.Now.Ticks
+                ' Reset before the handler is attached, so only this call's messages are
+                ' collected.
+                _infoMessage = New StringBuilder()
                 Try
                     ' A failed open becomes an exception so the general catch records it in the
                     ' result.
@@ -77,9 +80,6 @@ Namespace Silos.StocktakeStockLocation_HandlingUnit
                     sqlCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21549)
                     sqlCmd.CommandText = procResult.ProcName
                     sqlCmd.Parameters.AddRange(sqlParams.ToArray)
-                    ' Reset before the handler is attached, so only this call's messages are
-                    ' collected.
-                    _infoMessage = New StringBuilder()
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
                     sqlCmd.ExecuteNonQuery()
                     If Not GALROREN.Common.Helpers.APSV.IsWeb Then

@@ -91,6 +91,7 @@ Public Class API
             Dim dbConn As New Framework.Connection
             Dim cmd As New SqlCommand
             Dim loadStartTime As Long = DateTime.Now.Ticks
+            _infoMessage = New StringBuilder
             Try
                 If Not dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     Throw New Exception(dbConn.ConnectionError)
@@ -101,7 +102,6 @@ Public Class API
                 cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21304)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
-                _infoMessage = New StringBuilder
                 ' This collects server info messages, such as PRINT output, into _infoMessage
                 ' while the procedure runs.
                 AddHandler cmd.Connection.InfoMessage, New SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)

@@ -68,6 +68,7 @@ Namespace Silos.Stocktake_Cancel
                 Dim conn As New Connection
                 Dim cmd As New SqlCommand
                 Dim startTime As Long = DateTime.Now.Ticks
+                _infoMessage = New Text.StringBuilder
                 Try
 
                     ' A failed open becomes an Exception, which the general catch below records.
@@ -82,7 +83,6 @@ Namespace Silos.Stocktake_Cancel
                     cmd.CommandText = pr.ProcName
                     cmd.Parameters.AddRange(arrLst.ToArray())
 
-                    _infoMessage = New Text.StringBuilder
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     cmd.ExecuteNonQuery()

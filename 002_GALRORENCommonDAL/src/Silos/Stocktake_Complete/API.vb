@@ -42,6 +42,9 @@ Namespace Silos.Stocktake_Complete
                 Dim cmd As New SqlClient.SqlCommand
                 Dim start As Long = Date.Now.Ticks
 
+                ' A new buffer on each call keeps server messages from an earlier run out of
+                ' this result.
+                _infoMessage = New System.Text.StringBuilder
                 Try
                     ' A failed open is raised as an exception so the general catch records it like
                     ' any other failure.
@@ -53,9 +56,6 @@ Namespace Silos.Stocktake_Complete
                     cmd.CommandText = PR.ProcName
                     cmd.Parameters.AddRange(SQLParameters.ToArray)
 
-                    ' A new buffer on each call keeps server messages from an earlier run out of
-                    ' this result.
-                    _infoMessage = New System.Text.StringBuilder
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     cmd.ExecuteNonQuery()

@@ -52,6 +52,9 @@ Public Class API
             Dim cm As New SqlCommand
             Dim startTicks As Long = DateTime.Now().Ticks
 
+            ' A new buffer each run, created before the handler is attached, so only this
+            ' run's messages are collected.
+            _infoMessage = New StringBuilder
             Try
 
                 If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(cn.ConnectionError)
@@ -63,9 +66,6 @@ Public Class API
 
                 cm.Parameters.AddRange(parameters.ToArray)
 
-                ' A new buffer each run, created before the handler is attached, so only this
-                ' run's messages are collected.
-                _infoMessage = New StringBuilder
                 ' Server messages such as PRINT output arrive through InfoMessage, not as result
                 ' sets.
                 AddHandler cm.Connection.InfoMessage, AddressOf Proc_InfoMessage

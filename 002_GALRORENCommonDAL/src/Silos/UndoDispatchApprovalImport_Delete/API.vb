@@ -61,6 +61,9 @@ Namespace Silos.UndoDispatchApprovalImport_Delete
                 Dim conn As New Connection
                 Dim cmd As New SqlCommand
                 Dim procBeginTicks As Long = DateTime.Now.Ticks
+                ' A fresh builder per call, so messages from an earlier Execute on this
+                ' instance are not reported again.
+                _infoMessage = New StringBuilder
                 Try
                     ' OpenConn reports failure by returning False. Throwing here sends it to the
                     ' general Catch with the connection error text.
@@ -74,9 +77,6 @@ Namespace Silos.UndoDispatchApprovalImport_Delete
                     cmd.CommandText = retVal.ProcName
                     cmd.Parameters.AddRange(_parameterList.ToArray())
 
-                    ' A fresh builder per call, so messages from an earlier Execute on this
-                    ' instance are not reported again.
-                    _infoMessage = New StringBuilder
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     cmd.ExecuteNonQuery()

@@ -83,6 +83,7 @@ Public Class API
       Dim SQLCmd As New SqlClient.SqlCommand
       Dim i_queryid As Long = Date.Now.Ticks
 
+      _infoMessage = New StringBuilder
       Try
         If Not SQLConn.OpenConn(_AppDBCredentials.Server, _AppDBCredentials.Database, _AppDBCredentials.UserName, _AppDBCredentials.Password) Then Throw New Exception(SQLConn.ConnectionError)
 
@@ -96,7 +97,6 @@ Public Class API
         End With
 
         ' add the InfoMessage handler
-        _infoMessage = New StringBuilder
         ' The handler is attached before the procedure runs, so every server message it sends
         ' during the call is collected.
         AddHandler SQLCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -57,6 +57,9 @@ Namespace Silos.UndoDispatchApprovalImport_Validate
                 Dim conn As New Connection
                 Dim cmd As New SqlCommand
                 Dim procBeginTicks As Long = DateTime.Now.Ticks
+                ' Reset before the handler is attached so only this call's messages are
+                ' gathered.
+                _infoMessage = New StringBuilder
                 Try
                     ' A False from OpenConn becomes an exception here so it reaches the general
                     ' Catch and Finalise.
@@ -70,9 +73,6 @@ Namespace Silos.UndoDispatchApprovalImport_Validate
                     cmd.CommandText = retVal.ProcName
                     cmd.Parameters.AddRange(_parameterList.ToArray())
 
-                    ' Reset before the handler is attached so only this call's messages are
-                    ' gathered.
-                    _infoMessage = New StringBuilder
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     cmd.ExecuteNonQuery()

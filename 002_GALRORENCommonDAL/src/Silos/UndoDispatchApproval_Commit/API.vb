@@ -58,6 +58,9 @@ Namespace Silos.UndoDispatchApproval_Commit
                 Dim conn As New Connection
                 Dim cmd As New SqlCommand
                 Dim procBeginTicks As Long = DateTime.Now.Ticks
+                ' New per call so messages from earlier calls are not carried into this
+                ' result.
+                _infoMessage = New StringBuilder
                 Try
                     If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         ' OpenConn signals failure by returning False. Throwing here sends it to
@@ -71,9 +74,6 @@ Namespace Silos.UndoDispatchApproval_Commit
                     cmd.CommandText = retVal.ProcName
                     cmd.Parameters.AddRange(_parameterList.ToArray())
 
-                    ' New per call so messages from earlier calls are not carried into this
-                    ' result.
-                    _infoMessage = New StringBuilder
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     cmd.ExecuteNonQuery()

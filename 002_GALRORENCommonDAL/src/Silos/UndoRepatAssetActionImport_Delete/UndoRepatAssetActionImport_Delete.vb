@@ -47,6 +47,7 @@ Namespace Silos.UndoRepatAssetActionImport_Delete
         ' Taken before the connection opens, so the recorded duration includes connecting.
         Dim start = Date.Now.Ticks
 
+        _infoMessage = New Text.StringBuilder
         Try
           ' A failed open is raised as an ordinary exception so the general handler below
           ' finalises it.
@@ -59,8 +60,6 @@ Namespace Silos.UndoRepatAssetActionImport_Delete
           cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22096)
           cmd.CommandText = Result.ProcName
           cmd.Parameters.AddRange(Parameters.ToArray)
-
-          _infoMessage = New Text.StringBuilder
 
           ' Attached after the builder is reset and before execution, so every server message from
           ' this call is collected.

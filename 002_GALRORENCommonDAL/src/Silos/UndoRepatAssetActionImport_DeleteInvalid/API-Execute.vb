@@ -35,6 +35,7 @@ Namespace Silos.UndoRepatAssetActionImport_DeleteInvalid
 				Dim command As New SqlClient.SqlCommand
 				Dim queryStartTicks As Long = Date.Now.Ticks
 
+				_infoMessage = New System.Text.StringBuilder
 				Try
 					If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 						Throw New Exception(conn.ConnectionError)
@@ -47,7 +48,6 @@ Namespace Silos.UndoRepatAssetActionImport_DeleteInvalid
 						.Parameters.AddRange(params.ToArray)
 					End With
 					'set for capture sql Information messages
-					_infoMessage = New System.Text.StringBuilder
 					' Attached only for this call, so messages the proc prints end up in
 					' result.Information.
 					AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage
