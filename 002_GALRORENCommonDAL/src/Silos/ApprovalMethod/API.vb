@@ -203,10 +203,10 @@ Public Class CacheItem
             Try
                 ' Every row is kept unless IsNotWeb is set; then only rows whose ISNOTWEB column
                 ' is True are kept.
-                rows = From row In MasterData
+                rows = (From row In MasterData
                         Where (Not item.IsNotWeb) _
                         OrElse (item.IsNotWeb AndAlso row.Field(Of Boolean)(Fields.ISNOTWEB))
-                        Select row
+                        Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for ApprovalMethod", ex)
             End Try

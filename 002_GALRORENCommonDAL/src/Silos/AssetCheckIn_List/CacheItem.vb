@@ -108,7 +108,7 @@ Namespace Silos.AssetCheckIn_List
                                      AndAlso (.LabelClientID Is Nothing OrElse row.Field(Of Integer?)(Fields.LABELCLIENTID) = .LabelClientID) _
                                      AndAlso (.AssetTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETTYPEID) = .AssetTypeID) _
                                      AndAlso (.SalesOrderID Is Nothing OrElse row.Field(Of Integer?)(Fields.SALESORDERID) = .SalesOrderID) _
-                                     Select row)
+                                     Select row).ToList()
                     Catch ex As Exception
                         Throw New Exception("Linq filtering exception for AssetCheckIn_List", ex)
                     End Try

@@ -61,11 +61,11 @@ Public Class CacheItem
 
                 ' A True request keeps only rows flagged ISALLCHECKEDINASSET, and a False request
                 ' keeps every row.
-                rows = From row As DataRow In Me.MasterData
+                rows = (From row As DataRow In Me.MasterData
                        Where ( _
                            Not cachedItem.IsAllCheckedInAsset OrElse _
                            (cachedItem.IsAllCheckedInAsset AndAlso row.Field(Of Boolean)(Fields.ISALLCHECKEDINASSET)) _
-                       ) Select row
+                       ) Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for AssetMatchType" & "", ex)
             End Try

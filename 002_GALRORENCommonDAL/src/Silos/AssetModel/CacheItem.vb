@@ -91,7 +91,7 @@ Public Class CacheItem
                                   (Not cached.IsActive OrElse (cached.IsActive AndAlso rows.Field(Of Boolean)(Fields.ISACTIVE) = True)) AndAlso
                                   (cached.HazardGroupID Is Nothing OrElse (cached.HazardGroupID IsNot Nothing AndAlso rows.Field(Of Integer?)(Fields.HAZARDGROUPID) = cached.HazardGroupID)) AndAlso
                                   (cached.SmartMeterGroupID Is Nothing OrElse (cached.SmartMeterGroupID IsNot Nothing AndAlso rows.Field(Of Integer?)(Fields.SMARTMETERGROUPID) = cached.SmartMeterGroupID))
-                                  Select rows)
+                                  Select rows).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for AssetModel", ex)
             End Try

@@ -62,7 +62,7 @@ Namespace Silos.AssetModel_InclAllModels
                 If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
                     Dim filterTable As IEnumerable(Of DataRow)
                     Try
-                        filterTable = Me.MasterData.AsEnumerable.Where(Function(row) (.IsActive = False OrElse (.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE)))).Select(Function(row) row)
+                        filterTable = Me.MasterData.AsEnumerable.Where(Function(row) (.IsActive = False OrElse (.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE)))).Select(Function(row) row).ToList()
                     Catch ex As Exception
                         ' This wraps filter failures, such as a missing ISACTIVE column, with the
                         ' lookup name.

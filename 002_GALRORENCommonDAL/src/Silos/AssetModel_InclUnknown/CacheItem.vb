@@ -69,7 +69,7 @@ Namespace Silos.AssetModel_InclUnknown
 
 				Try
 
-					filteredData = MasterData.AsEnumerable().Where(Function(row) result.IsActive = False OrElse (result.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE))).Select(Function(row) row)
+					filteredData = MasterData.AsEnumerable().Where(Function(row) result.IsActive = False OrElse (result.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE))).Select(Function(row) row).ToList()
 
 				Catch ex As Exception
                     Throw New Exception($"Linq filtering exception for AssetModel_InclUnknown", ex)

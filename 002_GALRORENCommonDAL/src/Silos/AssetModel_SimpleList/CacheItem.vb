@@ -80,7 +80,7 @@ Public Class CacheItem
                 ' Each filter applies only when it is set: a Nothing ID or an IsActive of False
                 ' lets every row through. Example: a request for (Nothing, 3, True) keeps only
                 ' rows with ASSETTYPEID 3 and ISACTIVE true.
-                filteredRows = From row In Me.MasterData.AsEnumerable
+                filteredRows = (From row In Me.MasterData.AsEnumerable
                                Where (filteredCacheItem.AssetModelID Is Nothing _
                                OrElse (filteredCacheItem.AssetModelID IsNot Nothing _
                                AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = filteredCacheItem.AssetModelID)) _
@@ -89,7 +89,7 @@ Public Class CacheItem
                                AndAlso row.Field(Of Integer?)(Fields.ASSETTYPEID) = filteredCacheItem.AssetTypeID)) _
                                AndAlso (Not filteredCacheItem.IsActive _
                                OrElse (filteredCacheItem.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE)))
-                               Select row
+                               Select row).ToList()
 
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for AssetModel_SimpleList", ex)

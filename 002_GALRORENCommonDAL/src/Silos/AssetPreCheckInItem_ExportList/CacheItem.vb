@@ -145,7 +145,7 @@ FilterAssetPreCheckInStatusID)
             ' Null-valued columns never match a set integer filter, because the comparison yields
             ' Nothing, which Where treats as False. String filters ignore case, so "abc" matches
             ' "ABC". A null column counts as "", so it matches only an empty filter.
-            filtered = From row As DataRow In Me.MasterData.AsEnumerable
+            filtered = (From row As DataRow In Me.MasterData.AsEnumerable
                       Where ((ItemToAdd.AddedByUID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.ADDEDBYUID) = ItemToAdd.AddedByUID)) AndAlso
                       ((ItemToAdd.AssetModelID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.ASSETMODELID) = ItemToAdd.AssetModelID)) AndAlso
             ((ItemToAdd.AssetSerialNo Is Nothing OrElse If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper = ItemToAdd.AssetSerialNo.ToUpper)) AndAlso
@@ -154,14 +154,14 @@ FilterAssetPreCheckInStatusID)
             ((ItemToAdd.ConsignmentClientID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.CONSIGNMENTCLIENTID) = ItemToAdd.ConsignmentClientID)) AndAlso
             ((ItemToAdd.ReturnReasonID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.RETURNREASONID) = ItemToAdd.ReturnReasonID)) AndAlso
             ((ItemToAdd.TrackingCode Is Nothing OrElse If(row.Field(Of String)(Fields.TRACKINGCODE), "").ToUpper = ItemToAdd.TrackingCode.ToUpper))
-                      Select row
+                      Select row).ToList()
          Catch ex As Exception
-            ' The query runs lazily, so column or cast errors surface at Count below rather than
-            ' inside this Try.
+            ' ToList runs the query inside this Try, so column or cast errors are wrapped
+            ' here.
             Throw New Exception("Linq filtering exception for AssetPreCheckInItem_ExportList", ex)
          End Try
 
-         ' Count and CopyToDataTable each run the filter. CopyToDataTable throws on an empty
+         ' Count and CopyToDataTable read the list. CopyToDataTable throws on an empty
          ' sequence, so the empty result takes Clone instead.
          If filtered IsNot Nothing AndAlso filtered.Count > 0 Then
             ItemToAdd.MasterData = filtered.CopyToDataTable

@@ -121,10 +121,10 @@ Namespace Silos.AssetPreCheckInItem_FullList
 
                 Dim rows As IEnumerable(Of DataRow)
                 Try
-                    ' The query is deferred and only runs at rows.Count and CopyToDataTable below,
-                    ' outside this Try, so errors from a missing column or a bad cast surface
-                    ' there without this wrapper.
-                    rows = From row In MasterData.AsEnumerable
+                    ' ToList runs the query inside this Try, so errors from a missing column or a
+                    ' bad cast are wrapped here; rows.Count and CopyToDataTable below read the
+                    ' list.
+                    rows = (From row In MasterData.AsEnumerable
                                  Where (ApplyLinq.AddedByUID Is Nothing OrElse row.Field(Of Integer?)(Fields.ADDEDBYUID) = ApplyLinq.AddedByUID) _
                                  AndAlso (ApplyLinq.AssetModelID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETMODELID) = ApplyLinq.AssetModelID) _
                                  AndAlso CType(ApplyLinq.AssetSerialNo Is Nothing OrElse (If(row.Field(Of String)(Fields.ASSETSERIALNO), "")).ToUpper = (ApplyLinq.AssetSerialNo).ToUpper, Boolean?) _
@@ -133,12 +133,12 @@ Namespace Silos.AssetPreCheckInItem_FullList
                                  AndAlso (ApplyLinq.ConsignmentClientID Is Nothing OrElse row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = ApplyLinq.ConsignmentClientID) _
                                  AndAlso (ApplyLinq.ReturnReasonID Is Nothing OrElse row.Field(Of Integer?)(Fields.RETURNREASONID) = ApplyLinq.ReturnReasonID) _
                                  AndAlso CType(ApplyLinq.TrackingCode Is Nothing OrElse (If(row.Field(Of String)(Fields.TRACKINGCODE), "")).ToUpper = (ApplyLinq.TrackingCode).ToUpper, Boolean?)
-                                 Select row
+                                 Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for AssetPreCheckInItem_FullList", ex)
                 End Try
 
-                ' Count runs the filter once and CopyToDataTable runs it again.
+                ' Count and CopyToDataTable read the list; the filter has already run once.
                 If rows IsNot Nothing AndAlso rows.Count > 0 Then
                     ApplyLinq.MasterData = rows.CopyToDataTable
                 Else

@@ -75,7 +75,7 @@ Public Class CacheItem
                                                    Return (data.AssetServiceItemID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETSERVICEITEMID) = data.AssetServiceItemID) AndAlso True
                                                  End Function).Select(Function(row)
                                                                         Return row
-                                                                      End Function)
+                                                                      End Function).ToList()
       Catch ex As S.Exception
         Throw New S.Exception("Linq filtering exception for AssetServiceFile", ex)
       End Try

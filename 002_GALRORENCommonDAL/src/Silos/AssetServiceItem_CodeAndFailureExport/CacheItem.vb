@@ -147,9 +147,9 @@ Public Class CacheItem
     '      AS THERE ARE NO STORED COLUMNS THAT WE CAN FILTER ON, AND FURTHERMORE APPLYING
     '      LINQ/FILTERING CAUSES A 5 FOLD PERFORMANCE HIT
     If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
-      ' The query below is deferred, so rows are read only when Count and CopyToDataTable
-      ' enumerate it, not inside the Try.
-      Dim oEnumerableRowCollection As EnumerableRowCollection(Of DataRow)
+      ' The query below runs inside the Try (ToList), so Count and CopyToDataTable only
+      ' read the list.
+      Dim oEnumerableRowCollection As IEnumerable(Of DataRow)
       Dim oFilteredDataRows As IEnumerable(Of DataRow)
 
       'wrap this in a TRY/CATCH in case the linq filtering uses a column is doesn't exist in the dataset, or the column datatype doesn't match
@@ -169,7 +169,7 @@ Public Class CacheItem
                                       (oCacheItem.ServiceContractID Is Nothing OrElse (oCacheItem.ServiceContractID IsNot Nothing AndAlso DataRowExtensions.Field(Of Nullable(Of Integer))(row, Fields.SERVICECONTRACTID) = oCacheItem.ServiceContractID)) AndAlso
                                       (oCacheItem.ServiceItemTypeID Is Nothing OrElse (oCacheItem.ServiceItemTypeID IsNot Nothing AndAlso DataRowExtensions.Field(Of Nullable(Of Integer))(row, Fields.SERVICEITEMTYPEID) = oCacheItem.ServiceItemTypeID)) AndAlso
                                       (oCacheItem.ConsignmentClientID Is Nothing OrElse (oCacheItem.ConsignmentClientID IsNot Nothing AndAlso DataRowExtensions.Field(Of Nullable(Of Integer))(row, Fields.CONSIGNMENTCLIENTID) = oCacheItem.ConsignmentClientID))
-                                    Select row)
+                                    Select row).ToList()
       Catch ex As Exception
         ' The original error stays available as InnerException.
         Throw New Exception("Linq filtering exception for AssetServiceItem_CodeAndFailureExport", ex)

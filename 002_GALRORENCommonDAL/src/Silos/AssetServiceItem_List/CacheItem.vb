@@ -68,13 +68,13 @@ Namespace Silos.AssetServiceItem_List
                 Try
                     ' A row whose type is DBNull reads as Nothing. Compared with a requested type,
                     ' that gives Nothing, which Where treats as False, so such rows are dropped.
-                    rows = From row In MasterData Where If(linqFiltered.ServiceItemTypeID Is Nothing, True, linqFiltered.ServiceItemTypeID = row.Field(Of Integer?)(Fields.SERVICEITEMTYPEID))
-                           Select row
+                    rows = (From row In MasterData Where If(linqFiltered.ServiceItemTypeID Is Nothing, True, linqFiltered.ServiceItemTypeID = row.Field(Of Integer?)(Fields.SERVICEITEMTYPEID))
+                           Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for AssetServiceItem_List", ex)
                 End Try
 
-                ' Count runs the query, and CopyToDataTable runs it again. CopyToDataTable throws
+                ' The query has already run inside the Try. CopyToDataTable throws
                 ' on no rows, so an empty match falls back to Clone, which has the schema but no
                 ' rows.
                 If rows IsNot Nothing AndAlso rows.Count > 0 Then

@@ -189,9 +189,9 @@ Public Class CacheItem
         If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
             Dim rows As IEnumerable(Of DataRow) = Nothing
             Try
-                ' The query is deferred. It runs when rows is counted or copied below, so errors
-                ' from reading row fields are raised there.
-                rows = From row In Me.MasterData
+                ' ToList runs the query here, so errors from reading row fields are raised
+                ' inside this Try.
+                rows = (From row In Me.MasterData
                     Where (AssetStatusID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETSTATUSID) = AssetStatusID) AndAlso
                           (CanBeServiceContractTransfer = False OrElse row.Field(Of Boolean)(Fields.CANBESERVICECONTRACTTRANSFER) = CanBeServiceContractTransfer) AndAlso
                           (IsAllCheckedInAndNotTransferred = False OrElse row.Field(Of Boolean)(Fields.ISALLCHECKEDINANDNOTTRANSFERRED) = IsAllCheckedInAndNotTransferred) AndAlso
@@ -199,7 +199,7 @@ Public Class CacheItem
                           (IsNotComposite = False OrElse row.Field(Of Boolean)(Fields.ISNOTCOMPOSITE) = IsNotComposite) AndAlso
                           (CanBeDispatchApproval = False OrElse row.Field(Of Boolean)(Fields.CANBEDISPATCHAPPROVAL) = CanBeDispatchApproval) AndAlso
                         (IsAllRepatAsset = False OrElse row.Field(Of Boolean)(Fields.ISALLREPATASSET) = IsAllRepatAsset)
-                    Select row
+                    Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for AssetStatus", ex)
             End Try

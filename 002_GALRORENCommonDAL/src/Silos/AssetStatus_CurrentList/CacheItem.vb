@@ -96,11 +96,11 @@ Namespace Silos.AssetStatus_CurrentList
             If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
                 Dim filteredRows As IEnumerable(Of DataRow)
                 Try
-                    filteredRows = From row In Me.MasterData
+                    filteredRows = (From row In Me.MasterData
                                    Where (If(CacheItemInstance.AssetStatusID Is Nothing, True, row.Field(Of Integer?)(Fields.ASSETSTATUSID) = CacheItemInstance.AssetStatusID)) _
                                    AndAlso (If(CacheItemInstance.AssetTypeID Is Nothing, True, row.Field(Of Integer?)(Fields.ASSETTYPEID) = CacheItemInstance.AssetTypeID)) _
                                    AndAlso (Not CacheItemInstance.IsNotPendingDelivery OrElse row.Field(Of Boolean)(Fields.ISNOTPENDINGDELIVERY))
-                                   Select row
+                                   Select row).ToList()
                 Catch Ex As Exception
                     Throw New Exception("Linq filtering exception for AssetStatus_CurrentList", Ex)
                 End Try

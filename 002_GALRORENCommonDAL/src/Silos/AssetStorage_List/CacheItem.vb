@@ -74,16 +74,16 @@ Public Class CacheItem
         'If LinqParameters has parameters against it, then we run a Linq query against it which return the required records. Otherwise we simply return master data
         If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
             Dim rows As IEnumerable(Of DataRow)
-            ' The query is deferred: this Try only covers building it, and row values are read
-            ' later, when rows is counted and copied below. A row whose column is null never
+            ' ToList runs the query inside this Try, so row values are read here, not when
+            ' rows is counted and copied below. A row whose column is null never
             ' matches a set filter, because the nullable comparison yields Nothing, which Where
             ' treats as false.
             Try
                 'The following returns an EnumerableRowCollection https ://docs.microsoft.com/en-us/dotnet/api/system.data.datatableextensions.asenumerable?view=netframework-4.7.2
                 'The EnumerableRowCollection derives from IEnumerable<DataRow> 
                 'So, in our code below we are using "Dim rows As IEnumerable(Of DataRow)"
-                rows = From row In MasterData Where (NewCacheItem.AssetModelID Is Nothing OrElse (row.Field(Of Nullable(Of Integer))(Fields.ASSETMODELID) = NewCacheItem.AssetModelID)) AndAlso
-                                               (NewCacheItem.AssetTypeID Is Nothing OrElse (row.Field(Of Nullable(Of Integer))(Fields.ASSETTYPEID) = NewCacheItem.AssetTypeID))
+                rows = (From row In MasterData Where (NewCacheItem.AssetModelID Is Nothing OrElse (row.Field(Of Nullable(Of Integer))(Fields.ASSETMODELID) = NewCacheItem.AssetModelID)) AndAlso
+                                               (NewCacheItem.AssetTypeID Is Nothing OrElse (row.Field(Of Nullable(Of Integer))(Fields.ASSETTYPEID) = NewCacheItem.AssetTypeID))).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for AssetStorage_List", ex)
             End Try

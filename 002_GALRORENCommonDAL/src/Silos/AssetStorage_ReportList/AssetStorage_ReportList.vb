@@ -70,9 +70,9 @@ Public Class CacheItem
             ' hold ints for Field(Of Integer?) to read them.
             Try
                 'Apply any filters here
-                filteredData = From row In MasterData.AsEnumerable
+                filteredData = (From row In MasterData.AsEnumerable
                                Where (If(item.AssetModelID IsNot Nothing, row.Field(Of Integer?)(Fields.ASSETMODELID) = item.AssetModelID, True)) AndAlso (If(item.AssetTypeID IsNot Nothing, row.Field(Of Integer?)(Fields.ASSETTYPEID) = item.AssetTypeID, True))
-                               Select row
+                               Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for AssetStorage_ReportList", ex)
             End Try

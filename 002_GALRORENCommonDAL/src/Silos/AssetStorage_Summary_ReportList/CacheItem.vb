@@ -82,7 +82,7 @@ Public Class CacheItem
                                  ' a cast error.
                                  Return (newCI.AssetModelID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETMODELID) = newCI.AssetModelID) AndAlso
                                         (newCI.AssetTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETTYPEID) = newCI.AssetTypeID)
-                             End Function).Select(Function(row) row)
+                             End Function).Select(Function(row) row).ToList()
                 Catch ex As Exception
                 Throw New Exception("Linq filtering exception for AssetStorage_Summary_ReportList", ex)
                 End Try

@@ -65,7 +65,7 @@ Namespace Silos.AssetType
                         filteredRows = (From row In MasterData
                                         Where (If(.AssetTypeID IsNot Nothing, If(.AssetTypeID Is Nothing, False, row.Field(Of Integer?)(Fields.ASSETTYPEID) = .AssetTypeID), True))
                                         Select row
-                                        )
+                                        ).ToList()
 
                     Catch ex As Exception
                         Throw New Exception("Linq filtering exception for AssetType", ex)

@@ -74,11 +74,11 @@ Public Class CacheItem
         If Not LinqParameters Is Nothing AndAlso LinqParameters.Count > 0 Then
             Dim dataRows As IEnumerable(Of DataRow)
             Try
-                dataRows = From row In MasterData
+                dataRows = (From row In MasterData
                  Where
                     (Not result.AssetTypeID.HasValue OrElse (result.AssetTypeID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETTYPEID) = result.AssetTypeID)) _
                  Select
-                    row
+                    row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for AssetType_SimpleList", ex)
             End Try

@@ -74,7 +74,7 @@ Public Class CacheItem : Inherits Framework.CacheItem
                     ' for layer 7, rows with 7 are kept, and rows with 8 or DBNull are dropped.
                     dr = Me.MasterData.AsEnumerable.Where(
                         Function(row) resultItem.DispatchLayerStockLocationID Is Nothing OrElse (resultItem.DispatchLayerStockLocationID IsNot Nothing AndAlso row.Field(Of Integer?)(GALROREN.Common.DAL.Silos.Asset_DispatchPalletList.Fields.DISPATCHLAYERSTOCKLOCATIONID) = resultItem.DispatchLayerStockLocationID)
-                        ).Select(Function(row) row)
+                        ).Select(Function(row) row).ToList()
 
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for Asset_DispatchPalletList", ex)

@@ -194,7 +194,7 @@ Namespace Silos.Asset_Export
           ' Rows come from this item's cached MasterData, not from the database. A new criterion
           ' can therefore only narrow the cached set, and clearing a criterion cannot bring back
           ' rows the original query left out.
-          _rows = From row In MasterData
+          _rows = (From row In MasterData
                   Where (_newItem.AssetModelID Is Nothing OrElse (_newItem.AssetModelID.HasValue AndAlso row.Field(Of Nullable(Of Integer))(Fields.ASSETMODELID) = _newItem.AssetModelID)) AndAlso
                     (_newItem.AssetSerialNo Is Nothing OrElse (_newItem.AssetSerialNo IsNot Nothing AndAlso If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper() = _newItem.AssetSerialNo.ToUpper())) AndAlso
                     (_newItem.AssetTypeID Is Nothing OrElse (_newItem.AssetTypeID.HasValue AndAlso row.Field(Of Nullable(Of Integer))(Fields.ASSETTYPEID) = _newItem.AssetTypeID)) AndAlso
@@ -218,12 +218,12 @@ Namespace Silos.Asset_Export
                     (_newItem.ReturnReasonID Is Nothing OrElse (_newItem.ReturnReasonID.HasValue AndAlso row.Field(Of Nullable(Of Integer))(Fields.RETURNREASONID) = _newItem.ReturnReasonID)) AndAlso
                     (_newItem.ModelGroupID Is Nothing OrElse (_newItem.ModelGroupID.HasValue AndAlso row.Field(Of Nullable(Of Integer))(Fields.MODELGROUPID) = _newItem.ModelGroupID)) AndAlso
                     (_newItem.WorkflowTypeID Is Nothing OrElse (_newItem.WorkflowTypeID.HasValue AndAlso row.Field(Of Nullable(Of Integer))(Fields.WORKFLOWTYPEID) = _newItem.WorkflowTypeID))
-                  Select row
+                  Select row).ToList()
         Catch ex As Exception
           ' Wrapping keeps the original error as InnerException.
           Throw New Exception("Linq filtering exception for Asset_Export", ex)
         End Try
-        ' The query is deferred. It runs here for Count and runs again for CopyToDataTable.
+        ' The query has already run inside the Try; Count and CopyToDataTable read the list.
         If _rows IsNot Nothing AndAlso _rows.Count > 0 Then
           _newItem.MasterData = _rows.CopyToDataTable()
         Else

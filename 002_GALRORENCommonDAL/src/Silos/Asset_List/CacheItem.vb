@@ -195,7 +195,7 @@ Namespace Silos.Asset_List
                     ' empty columns. Strings match case-insensitively by upper-casing both sides
                     ' with the current culture, so "ab12" matches "AB12". Field(Of Boolean) cannot
                     ' read a null column.
-                    selected = From row In MasterData
+                    selected = (From row In MasterData
                                Where (Not clone.AssetModelID.HasValue OrElse (clone.AssetModelID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = clone.AssetModelID)) AndAlso
                                (clone.AssetSerialNo Is Nothing OrElse (clone.AssetSerialNo IsNot Nothing AndAlso If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper = clone.AssetSerialNo.ToUpper)) AndAlso
                                (Not clone.AssetTypeID.HasValue OrElse (clone.AssetTypeID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETTYPEID) = clone.AssetTypeID)) AndAlso
@@ -219,15 +219,14 @@ Namespace Silos.Asset_List
                                (Not clone.ReturnReasonID.HasValue OrElse (clone.ReturnReasonID.HasValue AndAlso row.Field(Of Integer?)(Fields.RETURNREASONID) = clone.ReturnReasonID)) AndAlso
                                (Not clone.ModelGroupID.HasValue OrElse (clone.ModelGroupID.HasValue AndAlso row.Field(Of Integer?)(Fields.MODELGROUPID) = clone.ModelGroupID)) AndAlso
                                (Not clone.WorkflowTypeID.HasValue OrElse (clone.WorkflowTypeID.HasValue AndAlso row.Field(Of Integer?)(Fields.WORKFLOWTYPEID) = clone.WorkflowTypeID))
-                               Select row
+                               Select row).ToList()
                 Catch ex As Exception
                     ' The original error is kept as InnerException. The message only names the
                     ' silo being filtered.
                     Throw New Exception("Linq filtering exception for Asset_List", ex)
                 End Try
-                ' The query is deferred. This Count and the CopyToDataTable call each run the
-                ' Where clause over MasterData, so row values are read here, outside the Try block
-                ' above.
+                ' The query has already run inside the Try block above, so this Count and the
+                ' CopyToDataTable call only read the list.
                 If selected IsNot Nothing AndAlso selected.Count > 0 Then
                     ' CopyToDataTable throws when its source has no rows, which is why the Count
                     ' check comes first. The new table holds copies of the matching rows, so the

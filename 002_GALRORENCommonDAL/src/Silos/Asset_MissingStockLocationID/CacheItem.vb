@@ -128,8 +128,7 @@ Public Class CacheItem
             Try
                 ' A null column value compared with a non-null filter gives Nothing, which Where
                 ' treats as False. For example, with AssetTypeID = 3, a row whose ASSETTYPEID is
-                ' null is dropped. The query is deferred and only runs when it is enumerated
-                ' below.
+                ' null is dropped. ToList runs the query here, inside the Try.
                 lstdata = (From row In MasterData
                                 Where (lCacheMatchingGood.AssetModelID Is Nothing OrElse
                                         (lCacheMatchingGood.AssetModelID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = lCacheMatchingGood.AssetModelID)
@@ -174,7 +173,7 @@ Public Class CacheItem
                         lCacheMatchingGood.WorkflowTypeID Is Nothing OrElse
                         (lCacheMatchingGood.WorkflowTypeID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.WORKFLOWTYPEID) = lCacheMatchingGood.WorkflowTypeID)
                         )
-                                Select row)
+                                Select row).ToList()
             Catch ex As Exception
                 ' Wraps the error so the message names this silo while keeping the original as the
                 ' inner exception.

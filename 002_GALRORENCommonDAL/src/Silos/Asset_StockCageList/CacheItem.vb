@@ -72,9 +72,9 @@ Public Class CacheItem
     If Not LinqParameters Is Nothing AndAlso LinqParameters.Count > 0 Then
       Dim rows As IEnumerable(Of DataRow)
       Try
-        rows = From row In MasterData
+        rows = (From row In MasterData
                Where (col.StockLayerStockLocationID Is Nothing OrElse col.StockLayerStockLocationID = row.Field(Of Integer?)(Fields.STOCKLAYERSTOCKLOCATIONID))
-               Select row
+               Select row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for Asset_StockCageList", ex)
       End Try

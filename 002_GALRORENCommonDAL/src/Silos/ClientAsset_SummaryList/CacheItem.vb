@@ -94,12 +94,12 @@ Namespace Silos.ClientAsset_SummaryList
         Try
           ' A row whose column is DBNull never matches a set criterion, because comparing Nothing
           ' with a value gives Nothing, which Where treats as False.
-          rows = From row As DataRow In Me.MasterData
+          rows = (From row As DataRow In Me.MasterData
                     Where (Not cacheItemLinq.AssetModelID.HasValue OrElse (cacheItemLinq.AssetModelID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = cacheItemLinq.AssetModelID)) _
                          AndAlso (Not cacheItemLinq.AssetTypeID.HasValue OrElse (cacheItemLinq.AssetTypeID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETTYPEID) = cacheItemLinq.AssetTypeID)) _
                          AndAlso (Not cacheItemLinq.ClientID.HasValue OrElse (cacheItemLinq.ClientID.HasValue AndAlso row.Field(Of Integer?)(Fields.CLIENTID) = cacheItemLinq.ClientID)) _
                          AndAlso (Not cacheItemLinq.ManufacturerID.HasValue OrElse (cacheItemLinq.ManufacturerID.HasValue AndAlso row.Field(Of Integer?)(Fields.MANUFACTURERID) = cacheItemLinq.ManufacturerID))
-                    Select row
+                    Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for ClientAsset_SummaryList", ex)
         End Try

@@ -229,7 +229,7 @@ Namespace Silos.ClientInvoiceFile_List
           ' Rows with a null CLIENTID always pass. Otherwise the ID must be in the allowed list.
           ' Allowed {3, 7}: rows with 3, 7 or null are kept, and 5 is dropped.
           filteredrows = (From row As DataRow In MasterData Where If(WebUID.HasValue AndAlso row.Field(Of Integer?)(Fields.CLIENTID).HasValue, ValidClientIDs.Contains(row.Field(Of Integer?)(Fields.CLIENTID)), True)
-            Select row)
+            Select row).ToList()
         Catch ex As Exception
           Throw New Exception($"Linq filtering exception for ClientInvoiceFile_List", ex)
         End Try

@@ -85,11 +85,11 @@ Public Class CacheItem
         '*******************************************************************************************************************
         If WebUID IsNot Nothing Then
             Dim selectedRows As IEnumerable(Of DataRow)
-            ' The query is lazy, so the predicate first runs when the rows are counted below.
+            ' ToList runs the predicate here, inside the Try, not when the rows are counted below.
             Try
                 ' Rows with no CLIENTID are always kept. With allowed clients 5 and 9, rows for 5,
                 ' 7 and an empty CLIENTID leave 5 and the empty one.
-                selectedRows = MasterData.AsEnumerable.Where(Function(row) (If(WebUID Is Nothing OrElse row.Field(Of Integer?)(Fields.CLIENTID) Is Nothing, True, allowedClients.Contains(row.Field(Of Integer?)(Fields.CLIENTID))))).Select(Function(row) row)
+                selectedRows = MasterData.AsEnumerable.Where(Function(row) (If(WebUID Is Nothing OrElse row.Field(Of Integer?)(Fields.CLIENTID) Is Nothing, True, allowedClients.Contains(row.Field(Of Integer?)(Fields.CLIENTID))))).Select(Function(row) row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for ClientInvoiceFile_WebList", ex)
             End Try

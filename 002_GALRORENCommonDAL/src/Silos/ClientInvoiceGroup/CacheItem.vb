@@ -62,10 +62,10 @@ Public Class CacheItem
 				' inactive rows, and True keeps active rows only. For example, (Nothing, False)
 				' returns every cached row.
 				_data =
-				From row In MasterData
+				(From row In MasterData
 				Where (Not _cachedObject.ClientID.HasValue OrElse (_cachedObject.ClientID.HasValue AndAlso row.Field(Of Integer?)(Fields.CLIENTID) = _cachedObject.ClientID)) AndAlso
 					(Not _cachedObject.IsActive OrElse (_cachedObject.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE)))
-				Select row
+				Select row).ToList()
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for ClientInvoiceGroup", ex)
 			End Try

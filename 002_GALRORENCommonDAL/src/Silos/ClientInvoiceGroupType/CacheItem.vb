@@ -81,10 +81,10 @@ Partial Public Class CacheItem
         Try
           ' A null ID does not filter by ID. IsUserOption False keeps every row, and True keeps
           ' only user-option rows.
-          qr = From Row As DataRow In MasterData
+          qr = (From Row As DataRow In MasterData
                Where (cw.ClientInvoiceGroupTypeID Is Nothing OrElse (Not cw.ClientInvoiceGroupTypeID Is Nothing AndAlso Row.Field(Of Integer?)(Fields.CLIENTINVOICEGROUPTYPEID) = cw.ClientInvoiceGroupTypeID)) _
              AndAlso ((Not cw.IsUserOption OrElse (cw.IsUserOption AndAlso Row.Field(Of Boolean)(Fields.ISUSEROPTION))))
-               Select Row
+               Select Row).ToList()
 
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for ClientInvoiceGroupType", ex)

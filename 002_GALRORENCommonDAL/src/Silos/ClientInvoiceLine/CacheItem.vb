@@ -215,7 +215,7 @@ Public Class CacheItem
         If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
             Dim results As IEnumerable(Of DataRow) = Nothing
             Try
-                ' The query is lazy: rows are only read when results is counted or copied below.
+                ' ToList reads the rows here, inside the Try; results is then counted and copied below.
                 results = (From row As DataRow In MasterData.AsEnumerable
                            Where (ret.AssetModelID Is Nothing OrElse (row.Field(Of Integer?)(Fields.ASSETMODELID) = ret.AssetModelID)) AndAlso
                                  (ret.AssetSerialNo Is Nothing OrElse (If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper = ret.AssetSerialNo.ToUpper)) AndAlso
@@ -236,7 +236,7 @@ Public Class CacheItem
                                  (Not ret.HasClientPrice OrElse (row.Field(Of Boolean)(Fields.HASCLIENTPRICE) = ret.HasClientPrice)) AndAlso
                                  (Not ret.HasNoClientPrice OrElse (row.Field(Of Boolean)(Fields.HASNOCLIENTPRICE) = ret.HasNoClientPrice)) AndAlso
                                  (ret.ClientInvoiceGroupID Is Nothing OrElse (row.Field(Of Integer?)(Fields.CLIENTINVOICEGROUPID) = ret.ClientInvoiceGroupID))
-                           Select row)
+                           Select row).ToList()
             Catch ex As Exception
                 ' Wraps the error so the message names this silo, and keeps the original as
                 ' InnerException.

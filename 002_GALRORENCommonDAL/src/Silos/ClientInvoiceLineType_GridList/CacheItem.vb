@@ -67,7 +67,7 @@ Namespace Silos.ClientInvoiceLineType_GridList
         Try
           ' With IsSelected False every row is kept. With True, only rows whose ISSELECTED column
           ' is true are kept.
-          filter = Me.MasterData.AsEnumerable.Where(Function(row) (Not result.IsSelected OrElse (result.IsSelected AndAlso row.Field(Of Boolean)(Fields.ISSELECTED)))).Select(Function(row) row)
+          filter = Me.MasterData.AsEnumerable.Where(Function(row) (Not result.IsSelected OrElse (result.IsSelected AndAlso row.Field(Of Boolean)(Fields.ISSELECTED)))).Select(Function(row) row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for ClientInvoiceLineType_GridList", ex)
         End Try

@@ -118,10 +118,9 @@ Public Class CacheItem
         If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
             Dim lst As IEnumerable(Of DataRow)
             Try
-                ' The query is deferred, so it runs at the Count and CopyToDataTable calls below,
-                ' outside this Try. Errors from row.Field, such as a missing column or a DBNull in
-                ' a Boolean column, are raised there unwrapped.
-                lst = From row In Me.MasterData.AsEnumerable() _
+                ' ToList runs the query inside this Try. Errors from row.Field, such as a missing
+                ' column or a DBNull in a Boolean column, are raised here and wrapped.
+                lst = (From row In Me.MasterData.AsEnumerable() _
                       Where If(AssetModelID Is Nothing, True, row.Field(Of Integer?)(Fields.ASSETMODELID) = AssetModelID) _
                         AndAlso If(AssetTypeID Is Nothing, True, row.Field(Of Integer?)(Fields.ASSETTYPEID) = AssetTypeID) _
                         AndAlso If(ClientPriceID Is Nothing, True, row.Field(Of Integer?)(Fields.CLIENTPRICEID) = ClientPriceID) _
@@ -132,14 +131,14 @@ Public Class CacheItem
                         AndAlso If(SmartMeterGroupID Is Nothing, True, row.Field(Of Integer?)(Fields.SMARTMETERGROUPID) = SmartMeterGroupID) _
                         AndAlso If(ClientInvoiceID Is Nothing, True, row.Field(Of Integer?)(Fields.CLIENTINVOICEID) = ClientInvoiceID) _
                         AndAlso If(HazardousBatteryConsignmentClientID Is Nothing, True, row.Field(Of Integer?)(Fields.HAZARDOUSBATTERYCONSIGNMENTCLIENTID) = HazardousBatteryConsignmentClientID)
-                      Select row
+                      Select row).ToList()
 
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for ClientInvoiceLine_Summary", ex)
             End Try
 
-            ' Count runs the whole filter once and CopyToDataTable runs it again, so every row is
-            ' checked twice.
+            ' The filter has already run once inside the Try; Count and CopyToDataTable read the
+            ' list.
             If lst IsNot Nothing AndAlso lst.Count > 0 Then
                 nci.MasterData = lst.CopyToDataTable
             Else

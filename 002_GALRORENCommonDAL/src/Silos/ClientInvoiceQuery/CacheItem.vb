@@ -64,7 +64,7 @@ Namespace Silos.ClientInvoiceQuery
           filteredRows =
             (From row In MasterData.AsEnumerable
              Where If(WebUID.HasValue AndAlso row.Field(Of Integer?)(Fields.CLIENTID).HasValue, _allowedClientIDs.Contains(row.Field(Of Integer?)(Fields.CLIENTID)), True)
-             Select row)
+             Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for ClientInvoiceQuery", ex)
         End Try

@@ -63,7 +63,7 @@ Namespace Silos.ClientInvoiceQuery_List
           filteredRows =
             (From row In MasterData.AsEnumerable
              Where If(WebUID.HasValue AndAlso row.Field(Of Integer?)(Fields.CLIENTID).HasValue, _allowedClientIDs.Contains(row.Field(Of Integer?)(Fields.CLIENTID)), True)
-             Select row)
+             Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for ClientInvoiceQuery_List", ex)
         End Try

@@ -270,10 +270,10 @@ Namespace Silos.ClientInvoiceStatus
         Try
           ' A False flag keeps every row; a True flag keeps only rows whose matching column is
           ' True.
-          res = From row In MasterData
+          res = (From row In MasterData
                 Where (Not ReturnCacheItem.IsClientVisible OrElse (ReturnCacheItem.IsClientVisible AndAlso row.Field(Of Boolean)(Fields.ISCLIENTVISIBLE))) AndAlso
                       (Not ReturnCacheItem.IsStatement OrElse (ReturnCacheItem.IsStatement AndAlso row.Field(Of Boolean)(Fields.ISSTATEMENT)))
-                Select row
+                Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for ClientInvoiceStatus", ex)
         End Try

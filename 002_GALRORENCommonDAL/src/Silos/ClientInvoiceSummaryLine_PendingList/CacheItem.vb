@@ -80,13 +80,13 @@ Namespace Silos.ClientInvoiceSummaryLine_PendingList
             If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
                 Dim filteredRows As IEnumerable(Of DataRow)
                 Try
-                    filteredRows = From row In Me.MasterData
+                    filteredRows = (From row In Me.MasterData
                                    Where (If(CacheItemInstance.AssetTypeID Is Nothing, True, row.Field(Of Integer?)(Fields.ASSETTYPEID) = CacheItemInstance.AssetTypeID)) _
                                    AndAlso (If(CacheItemInstance.HazardousBatteryConsignmentClientID Is Nothing, True, row.Field(Of Integer?)(Fields.HAZARDOUSBATTERYCONSIGNMENTCLIENTID) = CacheItemInstance.HazardousBatteryConsignmentClientID)) _
                                    AndAlso (If(CacheItemInstance.InvoiceLineTypeID Is Nothing, True, row.Field(Of Integer?)(Fields.INVOICELINETYPEID) = CacheItemInstance.InvoiceLineTypeID)) _
                                    AndAlso (If(CacheItemInstance.ClientInvoiceGroupID Is Nothing, True, row.Field(Of Integer?)(Fields.CLIENTINVOICEGROUPID) = CacheItemInstance.ClientInvoiceGroupID)) _
                                    AndAlso (If(CacheItemInstance.SalesOrderID Is Nothing, True, row.Field(Of Integer?)(Fields.SALESORDERID) = CacheItemInstance.SalesOrderID))
-                                   Select row
+                                   Select row).ToList()
                 Catch Ex As Exception
                     Throw New Exception("Linq filtering exception for ClientInvoiceSummaryLine_PendingList", Ex)
                 End Try

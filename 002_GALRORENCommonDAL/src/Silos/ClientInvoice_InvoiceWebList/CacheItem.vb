@@ -88,10 +88,10 @@ Public Class CacheItem
                  Where (Not WebUID.HasValue OrElse Not row.Field(Of Integer?)(Fields.CLIENTID).HasValue OrElse authClientIDs.Contains(row.Field(Of Integer?)(Fields.CLIENTID))) AndAlso
                    (If(item.ClientID Is Nothing OrElse Not item.ClientID.HasValue, True, If(row.Field(Of Integer?)(Fields.CLIENTID) Is Nothing, False, row.Field(Of Integer?)(Fields.CLIENTID) = item.ClientID))) AndAlso
                    (If(item.InvoiceTypeID Is Nothing OrElse Not item.InvoiceTypeID.HasValue, True, If(row.Field(Of Integer?)(Fields.INVOICETYPEID) Is Nothing, False, row.Field(Of Integer?)(Fields.INVOICETYPEID) = item.InvoiceTypeID)))
-                 Select row)
+                 Select row).ToList()
       Catch ex As System.Exception
-        ' The query is deferred, so its rows are read later at Count and CopyToDataTable, outside
-        ' this Try.
+        ' ToList reads the rows inside this Try; Count and CopyToDataTable then read the
+        ' list.
         Throw New Exception("Linq filtering exception for ClientInvoice_InvoiceWebList", ex)
       End Try
 

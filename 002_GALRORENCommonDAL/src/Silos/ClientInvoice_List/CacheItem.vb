@@ -110,15 +110,15 @@ Namespace Silos.ClientInvoice_List
           ' column is null, because comparing with a null Integer? gives Nothing, which Where
           ' treats as False. InvoiceRef is compared case-insensitively, so "inv1" matches "INV1",
           ' and a null row reference is compared as an empty string.
-          FilteredData = From row In Me.MasterData
+          FilteredData = (From row In Me.MasterData
                          Where (ClonedCacheItem.ClientID Is Nothing OrElse (ClonedCacheItem.ClientID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CLIENTID) = ClonedCacheItem.ClientID)) AndAlso (ClonedCacheItem.ClientInvoiceGroupID Is Nothing OrElse (ClonedCacheItem.ClientInvoiceGroupID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CLIENTINVOICEGROUPID) = ClonedCacheItem.ClientInvoiceGroupID)) AndAlso (ClonedCacheItem.ClientInvoiceGroupTypeID Is Nothing OrElse (ClonedCacheItem.ClientInvoiceGroupTypeID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CLIENTINVOICEGROUPTYPEID) = ClonedCacheItem.ClientInvoiceGroupTypeID)) AndAlso (ClonedCacheItem.InvoiceTypeID Is Nothing OrElse (ClonedCacheItem.InvoiceTypeID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.INVOICETYPEID) = ClonedCacheItem.InvoiceTypeID)) AndAlso (ClonedCacheItem.SalesOrderID Is Nothing OrElse (ClonedCacheItem.SalesOrderID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.SALESORDERID) = ClonedCacheItem.SalesOrderID)) AndAlso (ClonedCacheItem.InvoiceRef Is Nothing OrElse (ClonedCacheItem.InvoiceRef IsNot Nothing AndAlso (If(row.Field(Of String)(Fields.INVOICEREF), "")).ToUpper = ClonedCacheItem.InvoiceRef.ToUpper))
-                         Select row
+                         Select row).ToList()
         Catch ex As Exception
           ' The original error is kept as the InnerException.
           Throw New Exception("Linq filtering exception for ClientInvoice_List", ex)
         End Try
-        ' The query is deferred. Count and then CopyToDataTable each run it, so errors from the
-        ' Where clause come from here.
+        ' The query has already run inside the Try, so errors from the Where clause were
+        ' wrapped there; Count and CopyToDataTable read the list.
         If FilteredData IsNot Nothing AndAlso FilteredData.Count > 0 Then
           ClonedCacheItem.MasterData = FilteredData.CopyToDataTable
         Else

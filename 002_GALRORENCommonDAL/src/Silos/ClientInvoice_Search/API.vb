@@ -230,7 +230,7 @@ Namespace Silos.ClientInvoice_Search
                                                     'Apply LINQ Filtering
                                                     Return If(item.ClientID Is Nothing, True, row.Field(Of Integer?)(Fields.CLIENTID) = item.ClientID) AndAlso
                                                            If(item.ClientInvoiceID Is Nothing, True, row.Field(Of Integer?)(Fields.CLIENTINVOICEID) = item.ClientInvoiceID)
-                                                  End Function).Select(Function(row) row)
+                                                  End Function).Select(Function(row) row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for ClientInvoice_Search", ex)
         End Try

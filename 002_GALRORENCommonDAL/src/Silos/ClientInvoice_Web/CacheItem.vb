@@ -63,7 +63,7 @@ Public Class CacheItem
             Dim filteredData As IEnumerable(Of DataRow)
             Try
                 ' Rows with no CLIENTID pass for every user.
-                filteredData = Me.MasterData.AsEnumerable.Where(Function(row) WebUID.HasValue = False OrElse row.Field(Of Integer?)(Fields.CLIENTID).HasValue = False OrElse clientIDListForWebUser.Contains(row.Field(Of Integer?)(Fields.CLIENTID))).[Select](Function([row]) row)
+                filteredData = Me.MasterData.AsEnumerable.Where(Function(row) WebUID.HasValue = False OrElse row.Field(Of Integer?)(Fields.CLIENTID).HasValue = False OrElse clientIDListForWebUser.Contains(row.Field(Of Integer?)(Fields.CLIENTID))).[Select](Function([row]) row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for ClientInvoice_Web", ex)
             End Try

@@ -93,16 +93,16 @@ Public Class CacheItem
             If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
                 Dim filteredData As IEnumerable(Of DataRow)
                 Try
-                    ' The query is only built here; rows are read later, at Count and
-                    ' CopyToDataTable. A row with a null column never matches a filter that is set
+                    ' ToList runs the query here, so rows are read inside this Try, not at Count
+                    ' and CopyToDataTable. A row with a null column never matches a filter that is set
                     ' on that column.
-                    filteredData = From row In MasterData
+                    filteredData = (From row In MasterData
                                    Where (Not .ClientPriceID.HasValue OrElse (.ClientPriceID.HasValue AndAlso row.Field(Of Integer?)(Fields.CLIENTPRICEID) = .ClientPriceID)) _
                                        AndAlso (Not .ClientPriceItemID.HasValue OrElse (.ClientPriceItemID.HasValue AndAlso row.Field(Of Integer?)(Fields.CLIENTPRICEITEMID) = .ClientPriceItemID)) _
                                        AndAlso (Not .AssetModelID.HasValue OrElse (.AssetModelID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = .AssetModelID)) _
                                        AndAlso (Not .HazardGroupID.HasValue OrElse (.HazardGroupID.HasValue AndAlso row.Field(Of Integer?)(Fields.HAZARDGROUPID) = .HazardGroupID)) _
                                        AndAlso (Not .SmartMeterGroupID.HasValue OrElse (.SmartMeterGroupID.HasValue AndAlso row.Field(Of Integer?)(Fields.SMARTMETERGROUPID) = .SmartMeterGroupID)) _
-                                   Select row
+                                   Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for ClientPriceItem", ex)
                 End Try

@@ -109,9 +109,9 @@ Public Class CacheItem
             Try
                 ' A row whose CLIENTID is null compares as Nothing and is dropped whenever
                 ' ClientID is given.
-                rows = From row In Me.MasterData
+                rows = (From row In Me.MasterData
                     Where (((thisItem.ClientID Is Nothing) OrElse (thisItem.ClientID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CLIENTID) = thisItem.ClientID)))
-                    Select row
+                    Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for ClientPriceReview_FullList", ex)
             End Try

@@ -101,9 +101,9 @@ Public Class CacheItem
             Try
                 ' A null CLIENTID compares as Nothing, so the row is dropped whenever ClientID is
                 ' given.
-                rows = From row In Me.MasterData
+                rows = (From row In Me.MasterData
                     Where (((thisItem.ClientID Is Nothing) OrElse (thisItem.ClientID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CLIENTID) = thisItem.ClientID)))
-                    Select row
+                    Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for ClientPriceReview_List", ex)
             End Try

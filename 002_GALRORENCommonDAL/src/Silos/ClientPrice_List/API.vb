@@ -327,9 +327,9 @@ Namespace Silos.ClientPrice_List
 
 				Dim results As IEnumerable(Of DataRow)
 				Try
-					' The query is deferred. An error from Field (for example DBNull read as
-					' Boolean) surfaces at Count or CopyToDataTable below, not inside this Try.
-					results = From row In Me.MasterData
+					' ToList runs the query here. An error from Field (for example DBNull read as
+					' Boolean) surfaces inside this Try, not at Count or CopyToDataTable below.
+					results = (From row In Me.MasterData
 					  Where True _
 								 AndAlso (Not newItem.AssetModelID.HasValue OrElse (row.Field(Of Integer?)(Fields.ASSETMODELID) = newItem.AssetModelID)) _
 								 AndAlso (Not newItem.AssetTypeID.HasValue OrElse (row.Field(Of Integer?)(Fields.ASSETTYPEID) = newItem.AssetTypeID)) _
@@ -339,7 +339,7 @@ Namespace Silos.ClientPrice_List
 								 AndAlso (Not newItem.SmartMeterGroupID.HasValue OrElse (row.Field(Of Integer?)(Fields.SMARTMETERGROUPID) = newItem.SmartMeterGroupID)) _
 								 AndAlso (newItem.HasClientPriceItem = False OrElse (newItem.HasClientPriceItem AndAlso (row.Field(Of Boolean)(Fields.HASCLIENTPRICEITEM) = True))) _
 								 AndAlso (newItem.HasNoClientPriceItem = False OrElse (newItem.HasNoClientPriceItem AndAlso (row.Field(Of Boolean)(Fields.HASNOCLIENTPRICEITEM) = True))) _
-					  Select row
+					  Select row).ToList()
 
 				Catch ex As Exception
 					Throw New Exception("Linq filtering exception for ClientPrice_List", ex)

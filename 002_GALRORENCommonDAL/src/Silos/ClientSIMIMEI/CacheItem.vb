@@ -89,7 +89,7 @@ Public Class CacheItem : Inherits GALROREN.Common.DAL.Framework.CacheItem
 					' keeps only rows with ISUSED True.
 					Return (Not ResultCacheItem.IsUsed OrElse ResultCacheItem.IsUsed AndAlso row.Field(Of Boolean)(Fields.ISUSED)) AndAlso
 							(Not ResultCacheItem.IsUnused OrElse ResultCacheItem.IsUnused AndAlso row.Field(Of Boolean)(Fields.ISUNUSED))
-				End Function).Select(Function(row) row)
+				End Function).Select(Function(row) row).ToList()
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for ClientSIMIMEI", ex)
 			End Try

@@ -111,8 +111,8 @@ Public Class CacheItem
         If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
             Dim rows As IEnumerable(Of DataRow)
             Try
-                ' The query is deferred, so row values are read only when rows.Count and
-                ' CopyToDataTable run below. Field(Of Boolean) throws on a DBNull column value.
+                ' ToList runs the query here, so row values are read inside this Try, not at
+                ' rows.Count and CopyToDataTable below. Field(Of Boolean) throws on a DBNull column value.
                 rows = MasterData.AsEnumerable.Where(Function(row) _
                     ( _
                         ( _
@@ -151,7 +151,7 @@ Public Class CacheItem
                             item.IsOther AndAlso row.Field(Of Boolean)(Fields.ISOTHER) = True _
                         ) _
                     ) _
-                )
+                ).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for Client_List", ex)
             End Try

@@ -232,9 +232,9 @@ Namespace Silos.Client_OwnerInclIndustryList
             Try
                ' When IsActive is requested, Field(Of Boolean) needs a non-null ISACTIVE in every
                ' row.
-               LinqData = From row In MasterData.AsEnumerable
+               LinqData = (From row In MasterData.AsEnumerable
                   Where Not result.IsActive OrElse (result.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE))
-                  Select row
+                  Select row).ToList()
 
             Catch ex As Exception
                Throw New Exception("Linq filtering exception for Client_OwnerInclIndustryList", ex)

@@ -268,11 +268,11 @@ Namespace Silos.Client_OwnerList
                ' Rows with a null CLIENTID pass the security check for every user. Example:
                ' allowed IDs 3 and 7 with rows 3, 5 and null keep 3 and null. A user with no
                ' security rows sees only null-CLIENTID rows.
-               LinqData = From row In MasterData.AsEnumerable
+               LinqData = (From row In MasterData.AsEnumerable
                   Where (Not WebUID.HasValue OrElse (Not row.Field(Of Integer?)(Fields.CLIENTID).HasValue OrElse SecurityClientIDs.Contains(row.Field(Of Integer?)(Fields.CLIENTID)))) AndAlso
                      (Not result.IsActive OrElse (result.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE))) AndAlso
                      (Not result.IsNotUnknown OrElse (result.IsNotUnknown AndAlso row.Field(Of Boolean)(Fields.ISNOTUNKNOWN)))
-                  Select row
+                  Select row).ToList()
 
             Catch ex As Exception
                Throw New Exception("Linq filtering exception for Client_OwnerList", ex)

@@ -114,7 +114,7 @@ Public Class CacheItem
             Try
                 ' Rows with no CLIENTID pass the security check. Each flag filter passes every row
                 ' when its flag is False.
-                rows = From row In MasterData
+                rows = (From row In MasterData
                        Where If(WebUID.HasValue,
                               If(row.Field(Of Integer?)(Fields.CLIENTID) Is Nothing OrElse ClientIDList.Contains(row.Field(Of Integer?)(Fields.CLIENTID)), True, False), True) AndAlso
                            If(ci.ClientID IsNot Nothing,
@@ -127,7 +127,7 @@ Public Class CacheItem
                            If(ci.IsManufacturer, If(ci.IsManufacturer AndAlso row.Field(Of Boolean)(Fields.ISMANUFACTURER), True, False), True) AndAlso
                            If(ci.IsMixedRepatStockCage, If(ci.IsMixedRepatStockCage AndAlso row.Field(Of Boolean)(Fields.ISMIXEDREPATSTOCKCAGE), True, False), True) AndAlso
                            If(ci.HasClientInvoiceLineType, If(ci.HasClientInvoiceLineType AndAlso row.Field(Of Boolean)(Fields.HASCLIENTINVOICELINETYPE), True, False), True)
-                       Select row
+                       Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for Client_SimpleList", ex)
             End Try

@@ -62,7 +62,7 @@ Public Class CacheItem
                                                          Return ((
                                                                 (ConfigID Is Nothing OrElse (ConfigID IsNot Nothing AndAlso Nullable.Equals(row.Field(Of Integer?)(Fields.CONFIGID), ConfigID)))
                                                                 ))
-                                                     End Function).Select(Function(row) row)
+                                                     End Function).Select(Function(row) row).ToList()
 
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for Config", ex)

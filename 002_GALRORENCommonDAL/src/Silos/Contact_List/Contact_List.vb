@@ -264,9 +264,9 @@ Public Class CacheItem
 			 LinqParameters.Count > 0 Then
 			Dim result As IEnumerable(Of DataRow)
 			Try
-				result = From row In MasterData.AsEnumerable
+				result = (From row In MasterData.AsEnumerable
 						 Where (Not newCacheItem.IsActive OrElse (newCacheItem.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE) = True))
-						 Select row
+						 Select row).ToList()
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for Contact_List", ex)
 			End Try

@@ -308,11 +308,11 @@ Namespace Silos.Contact_SimpleList
                 Try
                     ' Example: a cached unfiltered table of 10 rows, 6 with ISACTIVE True, gives 6
                     ' rows for IsActive True and all 10 for IsActive False.
-                    dr = From row In Me.MasterData
+                    dr = (From row In Me.MasterData
                          Where
                     (Not cacheitem.IsActive OrElse cacheitem.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE)) AndAlso
                     (Not cacheitem.IsStatementApprovalRecipient OrElse cacheitem.IsStatementApprovalRecipient AndAlso row.Field(Of Boolean)(Fields.ISSTATEMENTAPPROVALRECIPIENT))
-                         Select row
+                         Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for Contact_SimpleList", ex)
                 End Try

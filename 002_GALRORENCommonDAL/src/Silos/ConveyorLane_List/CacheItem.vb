@@ -81,7 +81,7 @@ Public Property IsError As Boolean
 
       Try
         ' False keeps every row; True keeps only rows whose ISERROR is True.
-        FilteredData = Me.MasterData.AsEnumerable.Where(Function(row) (Not CacheItemFilter.IsError OrElse (CacheItemFilter.IsError AndAlso row.Field(Of Boolean)(Fields.ISERROR)))).Select(Function(row) row)
+        FilteredData = Me.MasterData.AsEnumerable.Where(Function(row) (Not CacheItemFilter.IsError OrElse (CacheItemFilter.IsError AndAlso row.Field(Of Boolean)(Fields.ISERROR)))).Select(Function(row) row).ToList()
       Catch ex As Exception
         Throw New Exception($"Linq filtering exception for ConveyorLane_List", ex)
       End Try

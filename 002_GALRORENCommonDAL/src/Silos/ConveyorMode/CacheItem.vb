@@ -87,7 +87,7 @@ Public Property IsConveyorOutput As Boolean
       Try
         ' A null ID keeps every mode, and ID 3 keeps only mode 3 rows, dropping rows with a null
         ' mode; True also keeps only rows flagged as conveyor output.
-        FilteredData = Me.MasterData.AsEnumerable.Where(Function(row) ((CacheItemFilter.ConveyorModeID Is Nothing OrElse (Not CacheItemFilter.ConveyorModeID Is Nothing AndAlso row.Field(Of Integer?)(Fields.CONVEYORMODEID) = CacheItemFilter.ConveyorModeID))) AndAlso (Not CacheItemFilter.IsConveyorOutput OrElse (CacheItemFilter.IsConveyorOutput AndAlso row.Field(Of Boolean)(Fields.ISCONVEYOROUTPUT)))).Select(Function(row) row)
+        FilteredData = Me.MasterData.AsEnumerable.Where(Function(row) ((CacheItemFilter.ConveyorModeID Is Nothing OrElse (Not CacheItemFilter.ConveyorModeID Is Nothing AndAlso row.Field(Of Integer?)(Fields.CONVEYORMODEID) = CacheItemFilter.ConveyorModeID))) AndAlso (Not CacheItemFilter.IsConveyorOutput OrElse (CacheItemFilter.IsConveyorOutput AndAlso row.Field(Of Boolean)(Fields.ISCONVEYOROUTPUT)))).Select(Function(row) row).ToList()
       Catch ex As Exception
         Throw New Exception($"Linq filtering exception for ConveyorMode", ex)
       End Try

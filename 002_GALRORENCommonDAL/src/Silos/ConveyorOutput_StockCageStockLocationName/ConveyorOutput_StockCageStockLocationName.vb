@@ -191,7 +191,7 @@ Namespace Silos.ConveyorOutput_StockCageStockLocationName
 					selection = (From row In MasterData Where
 									ApplyLinq.ConveyorModeID Is Nothing OrElse
 									(ApplyLinq.ConveyorModeID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CONVEYORMODEID) = ApplyLinq.ConveyorModeID)
-									).Select(Function(row) row)
+									).Select(Function(row) row).ToList()
 				Catch ex As Exception
 					Throw New Exception("Linq filtering exception for ConveyorOutput_StockCageStockLocationName", ex)
 				End Try

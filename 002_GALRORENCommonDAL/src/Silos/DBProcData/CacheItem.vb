@@ -59,9 +59,9 @@ Namespace Silos.DBProcData
             If CacheItemInstance.ProcID IsNot Nothing Then
                 Dim filteredRows As IEnumerable(Of DataRow)
                 Try
-                    filteredRows = From row In Me.MasterData
+                    filteredRows = (From row In Me.MasterData
                                    Where (If(CacheItemInstance.ProcID Is Nothing, True, row.Field(Of Integer?)(Fields.PROCID) = CacheItemInstance.ProcID))
-                                   Select row
+                                   Select row).ToList()
                 Catch Ex As Exception
                     Throw New Exception("Linq filtering exception for DBProcData", Ex)
                 End Try

@@ -101,7 +101,7 @@ Namespace Silos.DBSchedule
                        Where
                         (If(filteredItem.ScheduleID.HasValue = False, True, If(filteredItem.ScheduleID Is Nothing, False, row.Field(Of Nullable(Of Integer))(Fields.SCHEDULEID) = filteredItem.ScheduleID))) AndAlso
                         (If(filteredItem.SchedulerID.HasValue = False, True, If(filteredItem.SchedulerID Is Nothing, False, row.Field(Of Nullable(Of Integer))(Fields.SCHEDULERID) = filteredItem.SchedulerID)))
-                       Select row)
+                       Select row).ToList()
         Catch ex As Exception
           ' Adds the silo name to the message and keeps the original error as InnerException.
           Throw New Exception($"Linq filtering exception for DBSchedule", ex)

@@ -78,7 +78,7 @@ Namespace Silos.DBScheduleJob
                     ' A HasEventLog of False applies no filter on that column, while True keeps
                     ' only rows where it is True. A Nothing integer argument skips its column. For
                     ' example, JobID 5 with the others Nothing keeps only rows whose JOBID is 5.
-                    ' The query is deferred and first runs at the Count below.
+                    ' ToList runs the query inside the Try, before the Count below.
                     _result = (From row In MasterData
                                Where (Not HasEventLog OrElse row.Field(Of Boolean)(DBScheduleJob.Fields.HASEVENTLOG) = True) AndAlso
                                      If(JobDefID Is Nothing,
@@ -90,7 +90,7 @@ Namespace Silos.DBScheduleJob
                                      If(SchedulerID Is Nothing,
                                      True,
                                      row.Field(Of Integer?)(DBScheduleJob.Fields.SCHEDULERID) = SchedulerID)
-                               Select row)
+                               Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for DBScheduleJob", ex)
                 End Try

@@ -71,13 +71,13 @@ Public Class CacheItem
 
                 Dim filteredEnumerable As IEnumerable(Of DataRow)
                 Try
-                    ' With a filter, rows whose SCHEDULERID is null are dropped. The query is
-                    ' deferred, so errors in it surface at Count below, outside this Try.
+                    ' With a filter, rows whose SCHEDULERID is null are dropped. ToList runs the
+                    ' query here, so errors in it surface inside this Try.
                     filteredEnumerable = (From row In ' from the master data 
                                               Me.MasterData.AsEnumerable
                                           Where ' apply parameter filters as required
                                               (SchedulerID Is Nothing OrElse (Not (row.Field(Of Integer?)(Fields.SCHEDULERID)) Is Nothing AndAlso row.Field(Of Integer?)(Fields.SCHEDULERID) = SchedulerID)) _
-                                          Select row)
+                                          Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for DBScheduleJob_TaskList", ex)
                 End Try

@@ -75,7 +75,7 @@ Public Class CacheItem
             Try
                 ' False keeps every row. True keeps only rows whose ISUSERCONFIGURABLE column is
                 ' true.
-                dataRows = (From row In MasterData Where Not item.IsUserConfigurable OrElse (item.IsUserConfigurable AndAlso row.Field(Of Boolean)(Fields.ISUSERCONFIGURABLE)) Select row)
+                dataRows = (From row In MasterData Where Not item.IsUserConfigurable OrElse (item.IsUserConfigurable AndAlso row.Field(Of Boolean)(Fields.ISUSERCONFIGURABLE)) Select row).ToList()
             Catch ex As Exception
                 Throw New Exception($"Linq filtering exception for DBSecurityGroup", ex)
             End Try

@@ -88,11 +88,11 @@ Namespace Silos.DBUserRole
                     ' UserRoleID=Nothing and IsNotAdmin=False keeps just the rows whose
                     ' ISNOTSYSTEM is True. Setting UserRoleID to 5 would further keep only rows
                     ' whose USERROLEID is 5.
-                    filteredRows = From row In Me.MasterData
+                    filteredRows = (From row In Me.MasterData
                                    Where (Not CacheItemInstance.IsNotSystem OrElse (CacheItemInstance.IsNotSystem AndAlso row.Field(Of Boolean)(Fields.ISNOTSYSTEM))) _
                                    AndAlso (If(CacheItemInstance.UserRoleID IsNot Nothing, If(CacheItemInstance.UserRoleID Is Nothing, False, row.Field(Of Integer?)(Fields.USERROLEID) = CacheItemInstance.UserRoleID), True)) _
                                    AndAlso (Not CacheItemInstance.IsNotAdmin OrElse (CacheItemInstance.IsNotAdmin AndAlso row.Field(Of Boolean)(Fields.ISNOTADMIN)))
-                                   Select row
+                                   Select row).ToList()
                 Catch Ex As Exception
                     Throw New Exception("Linq filtering exception for DBUserRole", Ex)
                 End Try

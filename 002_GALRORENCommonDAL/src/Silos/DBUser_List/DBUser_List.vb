@@ -217,7 +217,7 @@ Public Class CacheItem
 			Try
 				' A False flag or a Nothing UserRoleID makes that condition true for every row, so
 				' it filters nothing.
-				query = From row In MasterData Where (Not result.IsNotSystem OrElse (result.IsNotSystem AndAlso row.Field(Of Boolean)(Fields.ISNOTSYSTEM))) AndAlso If(result.UserRoleID IsNot Nothing AndAlso result.UserRoleID IsNot Nothing, row.Field(Of Integer?)(Fields.USERROLEID) = result.UserRoleID, True) AndAlso (Not result.IsCompositeActive OrElse (result.IsCompositeActive AndAlso row.Field(Of Boolean)(Fields.ISCOMPOSITEACTIVE))) AndAlso (Not result.IsUseCase4Authorised OrElse (result.IsUseCase4Authorised AndAlso row.Field(Of Boolean)(Fields.ISUSECASE4AUTHORISED))) Select row
+				query = (From row In MasterData Where (Not result.IsNotSystem OrElse (result.IsNotSystem AndAlso row.Field(Of Boolean)(Fields.ISNOTSYSTEM))) AndAlso If(result.UserRoleID IsNot Nothing AndAlso result.UserRoleID IsNot Nothing, row.Field(Of Integer?)(Fields.USERROLEID) = result.UserRoleID, True) AndAlso (Not result.IsCompositeActive OrElse (result.IsCompositeActive AndAlso row.Field(Of Boolean)(Fields.ISCOMPOSITEACTIVE))) AndAlso (Not result.IsUseCase4Authorised OrElse (result.IsUseCase4Authorised AndAlso row.Field(Of Boolean)(Fields.ISUSECASE4AUTHORISED))) Select row).ToList()
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for DBUser_List", ex)
 			End Try

@@ -30,11 +30,11 @@ Namespace Silos.DBUser_SQLServerList
             If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then 'cache item requires filtering
                 Dim filteredrows As IEnumerable(Of DataRow)
                 Try
-                    filteredrows = From row As DataRow In MasterData
+                    filteredrows = (From row As DataRow In MasterData
                                    Where
                                        Not resultCacheItem.IsNotSystem OrElse
                                        (resultCacheItem.IsNotSystem AndAlso row.Field(Of Boolean)(Fields.ISNOTSYSTEM))
-                                   Select row
+                                   Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for DBUser_SQLServerList", ex)
                 End Try

@@ -107,7 +107,7 @@ Namespace Silos.DBUser_SimpleList
 															 Return True
 														 End Function).Select(Function(row As DataRow)
 																				  Return row
-																			  End Function)
+																			  End Function).ToList()
 				Catch ex As Exception
 					Throw New Exception("Linq filtering exception for DBUser_SimpleList", ex)
 				End Try

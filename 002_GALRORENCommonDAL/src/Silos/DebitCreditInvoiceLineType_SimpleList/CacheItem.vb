@@ -100,7 +100,7 @@ Public Class CacheItem
                         )
 
 
-                                                        End Function).Select(Function(row) row)
+                                                        End Function).Select(Function(row) row).ToList()
 
             Catch ex As Exception
 

@@ -82,11 +82,11 @@ Public Class CacheItem
 			Try
 				' Field returns Nothing for a database null, and comparing with Nothing is not
 				' True, so such rows drop out when that column is filtered.
-				filteredResults = From row In MasterData
+				filteredResults = (From row In MasterData
 													 Where ((filteredCacheItem.AssetTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETTYPEID) = filteredCacheItem.AssetTypeID) AndAlso
 																	(filteredCacheItem.ConsignmentClientID Is Nothing OrElse row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = filteredCacheItem.ConsignmentClientID) AndAlso
 																	(filteredCacheItem.DestructionCertificateStatusID Is Nothing OrElse row.Field(Of Integer?)(Fields.DESTRUCTIONCERTIFICATESTATUSID) = filteredCacheItem.DestructionCertificateStatusID))
-													 Select row
+													 Select row).ToList()
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for DestructionCertificate_List", ex)
 			End Try

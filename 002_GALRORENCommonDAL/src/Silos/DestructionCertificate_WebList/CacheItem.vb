@@ -99,7 +99,7 @@ Public Class CacheItem
             Where ((Not WebUID.HasValue OrElse (Not row.Field(Of Integer?)(Fields.CLIENTID).HasValue OrElse WebRowSecurityCIDs.Contains(row.Field(Of Integer?)(Fields.CLIENTID)))) AndAlso
                     (Not oItem.AssetTypeID.HasValue OrElse row.Field(Of Integer?)(Fields.ASSETTYPEID) = oItem.AssetTypeID) AndAlso
                     (Not oItem.ConsignmentClientID.HasValue OrElse row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = oItem.ConsignmentClientID))
-            Select row)
+            Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for DestructionCertificate_WebList", ex)
             End Try

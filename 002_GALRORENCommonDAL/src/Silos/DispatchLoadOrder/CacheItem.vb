@@ -85,7 +85,7 @@ Namespace Silos.DispatchLoadOrder
                           Where
                             (Not returnValue.DispatchLoadID.HasValue OrElse (returnValue.DispatchLoadID.HasValue AndAlso returnValue.DispatchLoadID = row.Field(Of Nullable(Of Integer))(Fields.DISPATCHLOADID))) AndAlso
                                 (Not returnValue.DispatchOrderID.HasValue OrElse (returnValue.DispatchOrderID.HasValue AndAlso returnValue.DispatchOrderID = row.Field(Of Nullable(Of Integer))(Fields.DISPATCHORDERID)))
-                          Select row)
+                          Select row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for DispatchLoadOrder", ex)
       End Try

@@ -125,7 +125,7 @@ Public Class CacheItem
                                  (If(_item.DispatchLoadNo Is Nothing, True, row.Field(Of Integer?)(Fields.DISPATCHLOADNO) = _item.DispatchLoadNo)) AndAlso
                                  (If(Not _item.IsChargeable, True, row.Field(Of Boolean)(Fields.ISCHARGEABLE))))
                           End Function).
-                Select(Function(row) row)
+                Select(Function(row) row).ToList()
 
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for DispatchLoad_List", ex)

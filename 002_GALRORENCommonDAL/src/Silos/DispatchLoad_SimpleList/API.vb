@@ -234,9 +234,9 @@ Namespace Silos.DispatchLoad_SimpleList
                     Dim rows As IEnumerable(Of DataRow)
                     Try
                         ' IsAllOpen False keeps every row, and True keeps rows whose ISALLOPEN
-                        ' column is True. The query is deferred, so Field(Of Boolean) runs when
-                        ' the rows are counted below. It throws there on a null ISALLOPEN.
-                        rows = From row As DataRow In Me.MasterData Where (Not result.IsAllOpen) OrElse (result.IsAllOpen AndAlso row.Field(Of Boolean)(Fields.ISALLOPEN)) Select row
+                        ' column is True. ToList runs the query here, so Field(Of Boolean) runs
+                        ' inside this Try. It throws here on a null ISALLOPEN.
+                        rows = (From row As DataRow In Me.MasterData Where (Not result.IsAllOpen) OrElse (result.IsAllOpen AndAlso row.Field(Of Boolean)(Fields.ISALLOPEN)) Select row).ToList()
                     Catch ex As Exception
                         Throw New Exception("Linq filtering exception for DispatchLoad_SimpleList", ex)
                     End Try

@@ -56,7 +56,7 @@ Public Class CacheItem
                    (newItem.DispatchOrderPriorityID Is Nothing OrElse (newItem.DispatchOrderPriorityID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.DISPATCHORDERPRIORITYID) = newItem.DispatchOrderPriorityID)) _
                    AndAlso
                    (newItem.StockLocationStockLocationID Is Nothing OrElse (newItem.StockLocationStockLocationID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.STOCKLOCATIONSTOCKLOCATIONID) = newItem.StockLocationStockLocationID)) _
-                      Select row)
+                      Select row).ToList()
             Catch ex As Exception
                 ' The wrap names this list so a failure can be traced to it.
                 Throw New Exception("Linq filtering exception for DispatchOrderStockLocation_StockCageFullList", ex)

@@ -257,11 +257,11 @@ Namespace Silos.DispatchOrderStockLocation_StockCageList
                     ' A False asset flag keeps all rows, and True keeps only rows flagged True.
                     ' When a location is requested, rows with a null LOCATIONID compare as Nothing
                     ' and are dropped.
-                    drc = From row In MasterData
+                    drc = (From row In MasterData
                           Where (Not NewCacheItem.HasCurrentDispatchOrderAsset OrElse
                                  (NewCacheItem.HasCurrentDispatchOrderAsset AndAlso row.Field(Of Boolean)(Fields.HASCURRENTDISPATCHORDERASSET))) AndAlso
                           If(NewCacheItem.LocationID Is Nothing, True, row.Field(Of Integer?)(Fields.LOCATIONID) = NewCacheItem.LocationID)
-                          Select row
+                          Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for DispatchOrderStockLocation_StockCageList", ex)
                 End Try

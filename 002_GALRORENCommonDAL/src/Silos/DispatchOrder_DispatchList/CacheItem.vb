@@ -103,13 +103,13 @@ Namespace Silos.DispatchOrder_DispatchList
                       Where _
                       (If(c.ConsignmentClientID IsNot Nothing, c.ConsignmentClientID IsNot Nothing AndAlso row.Field(Of Nullable(Of Integer))(Fields.CONSIGNMENTCLIENTID) = c.ConsignmentClientID, True)) AndAlso
                       (If(c.HasNonZeroTransportCostDispatchLoadOrder = True, c.HasNonZeroTransportCostDispatchLoadOrder = True AndAlso row.Field(Of Boolean)(Fields.HASNONZEROTRANSPORTCOSTDISPATCHLOADORDER), True))
-                      Select row)
+                      Select row).ToList()
 
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for DispatchOrder_DispatchList", ex)
         End Try
 
-        ' The query is deferred and runs here; Count and CopyToDataTable each enumerate it.
+        ' The query has already run inside the Try; Count and CopyToDataTable read the list.
         ' CopyToDataTable throws on an empty sequence, so the Else branch uses Clone to keep the
         ' schema with no rows.
         If linqData IsNot Nothing AndAlso linqData.Count > 0 Then

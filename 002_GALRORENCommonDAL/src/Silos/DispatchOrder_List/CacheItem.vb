@@ -173,7 +173,7 @@ Namespace Silos.DispatchOrder_List
                       AndAlso (Not c.IsRepatriation OrElse (c.IsRepatriation AndAlso row.Field(Of Boolean)(DAL.Silos.DispatchOrder_List.Fields.ISREPATRIATION) = True)) _
                       AndAlso (Not c.OwnerClientID.HasValue OrElse (c.OwnerClientID.HasValue AndAlso row.Field(Of Integer?)(DAL.Silos.DispatchOrder_List.Fields.OWNERCLIENTID) = c.OwnerClientID)) _
                       AndAlso (Not c.HasNonZeroTransportCostDispatchLoadOrder OrElse (c.HasNonZeroTransportCostDispatchLoadOrder AndAlso row.Field(Of Boolean)(DAL.Silos.DispatchOrder_List.Fields.HASNONZEROTRANSPORTCOSTDISPATCHLOADORDER) = True))
-                          Select row)
+                          Select row).ToList()
 
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for DispatchOrder_List", ex)

@@ -76,12 +76,12 @@ Public Class CacheItem
         If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
             Dim q As IEnumerable(Of DataRow)
             Try
-                ' A null client keeps all rows; IsAllOpen True keeps only ISALLOPEN rows. The
-                ' query is deferred, so rows are read at q.Count below.
-                q = From row In Me.MasterData
+                ' A null client keeps all rows; IsAllOpen True keeps only ISALLOPEN rows. ToList
+                ' reads the rows here, inside the Try, before q.Count below.
+                q = (From row In Me.MasterData
                     Where (If(newCI.ConsignmentClientID Is Nothing, True, row.Field(Of Int32?)(Fields.CONSIGNMENTCLIENTID) = newCI.ConsignmentClientID)) And
                        (If(newCI.IsAllOpen = False, True, If(newCI.IsAllOpen = True, row.Field(Of Boolean)(Fields.ISALLOPEN) = True, False)))
-                    Select row
+                    Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for DispatchOrder_SimpleList", ex)
             End Try

@@ -140,15 +140,15 @@ Namespace Silos.ErrorLog
                     AndAlso (CType(LinqCacheItem.MinorVersion, Nullable(Of Integer)) Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.MINORVERSION) = LinqCacheItem.MinorVersion) _
                     AndAlso (LinqCacheItem.UserName Is Nothing OrElse If(row.Field(Of String)(Fields.USERNAME), "").ToUpper = LinqCacheItem.UserName.ToUpper) _
                     AndAlso (LinqCacheItem.WebUserName Is Nothing OrElse If(row.Field(Of String)(Fields.WEBUSERNAME), "").ToUpper = LinqCacheItem.WebUserName.ToUpper)
-                     Select row)
+                     Select row).ToList()
                 Catch ex As Exception
-                    ' The original exception is kept as the inner exception. The query is
-                    ' deferred, so errors raised while rows are read appear at the count below,
-                    ' not here.
+                    ' The original exception is kept as the inner exception. ToList runs the
+                    ' query in the Try, so errors raised while rows are read are wrapped here,
+                    ' not at the count below.
                     Throw New Exception("Linq filtering exception for ErrorLog", ex)
                 End Try
 
-                ' The query runs twice, once for Count and once for CopyToDataTable.
+                ' The query has already run once; Count and CopyToDataTable read the list.
                 ' CopyToDataTable throws on an empty sequence, so that case is handled separately
                 ' below.
                 If dr IsNot Nothing AndAlso dr.Count > 0 Then

@@ -84,12 +84,12 @@ Namespace Silos.ErrorType
             If Not LinqParameters Is Nothing AndAlso LinqParameters.Count > 0 Then
                 Dim qdt As IEnumerable(Of DataRow) = Nothing
                 Try
-                    qdt = From row In MasterData.AsEnumerable
+                    qdt = (From row In MasterData.AsEnumerable
                           Where If(SelectCacheItem.ErrorTypeID Is Nothing, True, If(SelectCacheItem.ErrorTypeID Is Nothing, False, row.Field(Of Integer?)(Fields.ERRORTYPEID) = SelectCacheItem.ErrorTypeID))
-                          Select row
+                          Select row).ToList()
                 Catch ex As Exception
-                    ' The query is deferred. Errors from reading rows surface when qdt is
-                    ' enumerated below, outside this Try.
+                    ' ToList runs the query here. Errors from reading rows surface inside this
+                    ' Try, not when qdt is read below.
                     Throw New Exception("Linq filtering exception for ErrorType", ex)
                 End Try
                 ' CopyToDataTable throws on an empty sequence. When nothing matches, Clone gives

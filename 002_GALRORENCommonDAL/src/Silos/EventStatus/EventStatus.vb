@@ -201,7 +201,7 @@ Namespace Silos.EventStatus
                 Try
                     ' A null status means no status filter. A flag of False means no pending
                     ' filter, and True keeps only rows where ISNOTALLPENDING is true.
-                    rows = From row As DataRow In MasterData.AsEnumerable Where (Not ci.EventStatusID.HasValue OrElse (ci.EventStatusID.HasValue AndAlso row.Field(Of Integer?)(Fields.EVENTSTATUSID) = ci.EventStatusID)) AndAlso (Not ci.IsNotAllPending OrElse (ci.IsNotAllPending AndAlso row.Field(Of Boolean)(Fields.ISNOTALLPENDING))) Select row
+                    rows = (From row As DataRow In MasterData.AsEnumerable Where (Not ci.EventStatusID.HasValue OrElse (ci.EventStatusID.HasValue AndAlso row.Field(Of Integer?)(Fields.EVENTSTATUSID) = ci.EventStatusID)) AndAlso (Not ci.IsNotAllPending OrElse (ci.IsNotAllPending AndAlso row.Field(Of Boolean)(Fields.ISNOTALLPENDING))) Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for EventStatus", ex)
                 End Try

@@ -64,10 +64,10 @@ Public Class CacheItem
             Dim linqRows As System.Collections.Generic.IEnumerable(Of DataRow)
             Try
                 ' The comparison is case-insensitive, so "ab1" matches "AB1". A null column counts
-                ' as "". The query is deferred and only runs at Count and CopyToDataTable below.
+                ' as "". ToList runs the query here, inside the Try, not at Count and CopyToDataTable below.
                 linqRows = (From row In Me.MasterData
                             Where (If(newItem.CompositeFailureCode IsNot Nothing, If(row.Field(Of String)(Fields.COMPOSITEFAILURECODE), "").ToUpper = newItem.CompositeFailureCode.ToUpper, True))
-                           Select row)
+                           Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for FailureCategory_ByServiceItem", ex)
             End Try

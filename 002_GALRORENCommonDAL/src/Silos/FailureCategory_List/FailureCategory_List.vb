@@ -35,8 +35,8 @@ Partial Public Class CacheItem
                 ' When IsActive is True, only active rows are kept. When it is False, no active
                 ' filter is applied, so both active and inactive rows pass. A Nothing ID or
                 ' service item type means that column is not filtered.
-                rows = From row In MasterData Where (cn.FailureCategoryID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.FAILURECATEGORYID) = cn.FailureCategoryID) _
-                And If(cn.IsActive, row.Field(Of Boolean)(Fields.ISACTIVE) = cn.IsActive, True) And (cn.ServiceItemTypeID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.SERVICEITEMTYPEID) = cn.ServiceItemTypeID)
+                rows = (From row In MasterData Where (cn.FailureCategoryID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.FAILURECATEGORYID) = cn.FailureCategoryID) _
+                And If(cn.IsActive, row.Field(Of Boolean)(Fields.ISACTIVE) = cn.IsActive, True) And (cn.ServiceItemTypeID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.SERVICEITEMTYPEID) = cn.ServiceItemTypeID)).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for FailureCategory_List", ex)
             End Try

@@ -167,7 +167,7 @@ Public Class CacheItem
             Dim rows As IEnumerable(Of DataRow)
             Try
                 ' A Nothing FailureTypeID keeps every row.
-                rows = From row In MasterData Where cn.FailureTypeID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.FAILURETYPEID) = cn.FailureTypeID
+                rows = (From row In MasterData Where cn.FailureTypeID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.FAILURETYPEID) = cn.FailureTypeID).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for FailureType", ex)
             End Try

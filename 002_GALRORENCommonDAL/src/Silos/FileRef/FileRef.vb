@@ -374,7 +374,7 @@ Public Class CacheItem
                 filteredData = MasterData.AsEnumerable.Where _
                        (Function(row) If(WebUID Is Nothing, True, If(row.Field(Of Int32?)(Fields.CLIENTID).HasValue _
                                                                     , rowSecurityClientIDList.Contains(row.Field(Of Int32?)(Fields.CLIENTID)), True))) _
-                            .Select(Function(row) row)
+                            .Select(Function(row) row).ToList()
 
 
             Catch ex As Exception

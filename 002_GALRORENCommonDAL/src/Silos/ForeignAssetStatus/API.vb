@@ -259,19 +259,19 @@ Namespace Silos.ForeignAssetStatus
 
 				Try
 					' A False flag keeps every row, and True keeps rows whose column is True. The
-					' query is deferred, so row.Field runs at Count and CopyToDataTable below,
-					' outside this Try.
-					query = From row In MasterData.AsEnumerable
+					' query runs here (ToList), so row.Field runs inside this Try, not at Count
+					' and CopyToDataTable below.
+					query = (From row In MasterData.AsEnumerable
 								Where (Not itemToReturn.IsAllConsignment OrElse (itemToReturn.IsAllConsignment AndAlso row.Field(Of Boolean)(Fields.ISALLCONSIGNMENT))) AndAlso
 													 (Not itemToReturn.IsAllOriginator OrElse (itemToReturn.IsAllOriginator AndAlso row.Field(Of Boolean)(Fields.ISALLORIGINATOR)))
-								Select row
+								Select row).ToList()
 
 				Catch ex As Exception
 					Throw New Exception("Linq filtering exception for ForeignAssetStatus", ex)
 				End Try
 
 				' CopyToDataTable throws on an empty sequence, hence the schema-only Clone. Count
-				' enumerates the query once more before copying.
+				' and CopyToDataTable read the list.
 				If query IsNot Nothing AndAlso query.Count > 0 Then
 					' If we need to convert the IEnumerable to a DataTable, use CopyToDataTable.
 					' Note that this requires a reference to System.Data.DataSetExtensions.

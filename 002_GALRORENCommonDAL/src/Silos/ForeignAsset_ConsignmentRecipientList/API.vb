@@ -244,10 +244,10 @@ Namespace Silos.ForeignAsset_ConsignmentRecipientList
 
         Try
           ' IsExternal False keeps every row, and True keeps rows whose ISEXTERNAL is True. The
-          ' query is deferred, so row.Field runs at Count and CopyToDataTable, outside this Try.
-          query = From row In MasterData.AsEnumerable
+          ' query runs here (ToList), so row.Field runs inside this Try, not at Count and CopyToDataTable.
+          query = (From row In MasterData.AsEnumerable
                   Where (Not itemToReturn.IsExternal OrElse (itemToReturn.IsExternal AndAlso row.Field(Of Boolean)(Fields.ISEXTERNAL)))
-                  Select row
+                  Select row).ToList()
 
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for ForeignAsset_ConsignmentRecipientList", ex)

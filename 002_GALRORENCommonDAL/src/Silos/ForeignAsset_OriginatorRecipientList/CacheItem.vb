@@ -74,7 +74,7 @@ Namespace Silos.ForeignAsset_OriginatorRecipientList
                     linqFilterResults = MasterData.
                     AsEnumerable().
                     Where(Function(row) Not linqCacheItem.IsExternal OrElse (linqCacheItem.IsExternal AndAlso row.Field(Of Boolean)(Fields.ISEXTERNAL))).
-                    Select(Function(row) row)
+                    Select(Function(row) row).ToList()
 
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for ForeignAsset_OriginatorRecipientList", ex)

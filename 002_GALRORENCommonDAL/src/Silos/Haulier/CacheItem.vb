@@ -76,7 +76,7 @@ Public Class CacheItem
                                Return (cachedItem.HaulierTypeID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.HAULIERTYPEID) = cachedItem.HaulierTypeID) _
                                AndAlso (cachedItem.IsActive = False OrElse row.Field(Of Boolean)(Fields.ISACTIVE) = cachedItem.IsActive)
                            End Function) _
-                    .Select(Function(row) row)
+                    .Select(Function(row) row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for Haulier", ex)
             End Try

@@ -300,9 +300,9 @@ Namespace Silos.Haulier_BySalesOrderLoadTypeID
 
                     ' With IsActive False every row passes. With True, only rows whose ISACTIVE
                     ' column is True pass.
-                    FilteredTable = From row As DataRow In MasterData
+                    FilteredTable = (From row As DataRow In MasterData
                                     Where Not result.IsActive OrElse (result.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE))
-                                    Select row
+                                    Select row).ToList()
 
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for Haulier_BySalesOrderLoadTypeID", ex)

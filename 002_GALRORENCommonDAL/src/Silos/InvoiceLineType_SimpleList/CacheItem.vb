@@ -53,7 +53,7 @@ Public Class CacheItem
         linqData = (From row In Me.MasterData
                    Where
           If(newItem.ServiceItemTypeID Is Nothing, True, If(newItem.ServiceItemTypeID Is Nothing, False, row.Field(Of Integer?)(Fields.SERVICEITEMTYPEID) = newItem.ServiceItemTypeID))
-                   Select row)
+                   Select row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for InvoiceLineType_SimpleList", ex)
       End Try

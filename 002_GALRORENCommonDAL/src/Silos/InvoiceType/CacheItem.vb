@@ -62,7 +62,7 @@ Inherits DAL.Framework.CacheItem
                    Where
           (If(newItem.IsDebitOrCredit, False, True) OrElse (newItem.IsDebitOrCredit AndAlso row.Field(Of Boolean)(Fields.ISDEBITORCREDIT))) AndAlso
           (If(newItem.IsNotDebitOrCredit, False, True) OrElse (newItem.IsNotDebitOrCredit AndAlso row.Field(Of Boolean)(Fields.ISNOTDEBITORCREDIT)))
-                   Select row)
+                   Select row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for InvoiceType", ex)
       End Try

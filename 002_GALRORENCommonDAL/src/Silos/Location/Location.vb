@@ -209,9 +209,9 @@ Namespace Silos.Location
 				'Table level filtering
 				Dim result As IEnumerable(Of DataRow)
 				Try
-					result = From row In MasterData
+					result = (From row In MasterData
 							Where (NewCacheItem.LocationID Is Nothing OrElse (NewCacheItem.LocationID IsNot Nothing AndAlso NewCacheItem.LocationID = row.Field(Of Integer?)(Fields.LOCATIONID)))
-							Select row
+							Select row).ToList()
 				Catch ex As Exception
 					Throw New Exception("Linq filtering exception for Location", ex)
 				End Try

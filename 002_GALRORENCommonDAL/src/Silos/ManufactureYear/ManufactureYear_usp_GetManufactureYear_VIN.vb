@@ -202,9 +202,9 @@ Namespace Silos.ManufactureYear
             If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
                 Dim query As IEnumerable(Of DataRow)
                 Try
-                    query = From row In MasterData.AsEnumerable
+                    query = (From row In MasterData.AsEnumerable
                             Where result.IsNotUnknown = False OrElse (result.IsNotUnknown AndAlso row.Field(Of Boolean)(Fields.ISNOTUNKNOWN))
-                            Select row
+                            Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for ManufactureYear", ex)
                 End Try

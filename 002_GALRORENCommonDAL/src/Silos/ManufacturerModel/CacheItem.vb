@@ -93,9 +93,9 @@ Namespace Silos.ManufacturerModel
                 Try
 
                     ' A null database value reads as Nothing, and the comparison then fails, so
-                    ' such rows are excluded whenever that filter is supplied. The query runs
-                    ' lazily: errors raised while reading rows surface at Count and
-                    ' CopyToDataTable below, not inside this Try.
+                    ' such rows are excluded whenever that filter is supplied. ToList runs the
+                    ' query here: errors raised while reading rows surface inside this Try,
+                    ' not at Count and CopyToDataTable below.
                     linqResult = (From row In Me.MasterData
                                   Where
                                       ((Not AssetModelID.HasValue) OrElse
@@ -104,7 +104,7 @@ Namespace Silos.ManufacturerModel
                                                 (row.Field(Of Nullable(Of Integer))(Fields.MANUFACTURERID) = ManufacturerID)) AndAlso
                                       ((Not AssetTypeID.HasValue) OrElse
                                                 (row.Field(Of Nullable(Of Integer))(Fields.ASSETTYPEID) = AssetTypeID))
-                                  Select row)
+                                  Select row).ToList()
 
                 Catch ex As Exception
 

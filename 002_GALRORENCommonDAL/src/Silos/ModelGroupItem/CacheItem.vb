@@ -92,7 +92,7 @@ Public Class CacheItem
                 ' rows where the column is True. For example, ModelGroupID 5 with IsNotDefault
                 ' True keeps rows with MODELGROUPID 5 and ISNOTDEFAULT True. A set flag needs
                 ' non-null values in its column.
-                filtRows = From row In MasterData
+                filtRows = (From row In MasterData
                      Where (ret.AssetTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETTYPEID) = ret.AssetTypeID) _
                        AndAlso (ret.ModelGroupID Is Nothing OrElse row.Field(Of Integer?)(Fields.MODELGROUPID) = ret.ModelGroupID) _
                        AndAlso (ret.ServiceContractID Is Nothing OrElse row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = ret.ServiceContractID) _
@@ -100,7 +100,7 @@ Public Class CacheItem
                        AndAlso (Not ret.IsServiceContractModelGroup OrElse (ret.IsServiceContractModelGroup AndAlso row.Field(Of Boolean)(Fields.ISSERVICECONTRACTMODELGROUP))) _
                        AndAlso (Not ret.IsRepatAssetModelGroup OrElse (ret.IsRepatAssetModelGroup AndAlso row.Field(Of Boolean)(Fields.ISREPATASSETMODELGROUP))) _
                        AndAlso (Not ret.IsNotDefault OrElse (ret.IsNotDefault AndAlso row.Field(Of Boolean)(Fields.ISNOTDEFAULT)))
-                     Select row
+                     Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for ModelGroupItem", ex)
             End Try

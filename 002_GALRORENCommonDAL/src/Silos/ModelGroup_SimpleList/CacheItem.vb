@@ -88,7 +88,7 @@ Public Class CacheItem
         ' ISACTIVE True, which must be non-null.
         ret = (From row In MasterData
                Where (Not newCacheItem.IsActive OrElse (newCacheItem.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE)))
-               Select row)
+               Select row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for ModelGroup_SimpleList", ex)
       End Try

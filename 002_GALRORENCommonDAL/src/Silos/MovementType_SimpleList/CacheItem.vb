@@ -73,7 +73,7 @@ Public Class CacheItem
         ret = (From row In MasterData
                Where (Not newCacheItem.IsAllAsset OrElse (newCacheItem.IsAllAsset AndAlso row.Field(Of Boolean)(Fields.ISALLASSET))) AndAlso
                      (Not newCacheItem.IsAllStockLocation OrElse (newCacheItem.IsAllStockLocation AndAlso row.Field(Of Boolean)(Fields.ISALLSTOCKLOCATION)))
-               Select row)
+               Select row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for MovementType_SimpleList", ex)
       End Try

@@ -259,11 +259,11 @@ Namespace Silos.Movement_AssetList
                 Try
                     ' A Nothing filter keeps every row. A row whose SALESORDERLINEID is DBNull
                     ' reads as Nothing, so the comparison yields Nothing and Where drops that row
-                    ' whenever a line ID is requested. The query is deferred and only runs at
-                    ' Count and CopyToDataTable below.
-                    filteredRows = From row In MasterData
+                    ' whenever a line ID is requested. ToList runs the query here, inside the
+                    ' Try, not at Count and CopyToDataTable below.
+                    filteredRows = (From row In MasterData
                                   Where (_cacheItem.SalesOrderLineID Is Nothing OrElse row.Field(Of Integer?)(Fields.SALESORDERLINEID) = _cacheItem.SalesOrderLineID)
-                                  Select row
+                                  Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for Movement_AssetList", ex)
                 End Try

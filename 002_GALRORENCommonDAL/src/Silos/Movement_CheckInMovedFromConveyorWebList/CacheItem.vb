@@ -79,10 +79,10 @@ Namespace Silos.Movement_CheckInMovedFromConveyorWebList
         Dim filteredRows As IEnumerable(Of DataRow)
         Try
           ' A null CLIENTID is always kept. Example: clients {3,7} and rows 3, 5 and null keep 3
-          ' and null. The query is deferred, so errors while evaluating it surface at Count or
-          ' CopyToDataTable, outside this Try.
+          ' and null. ToList runs the query here, so errors while evaluating it surface inside
+          ' this Try, not at Count or CopyToDataTable.
           filteredRows = (From row In Me.MasterData Where (If([WebUID].HasValue, If(row.Field(Of Integer?)(Fields.CLIENTID).HasValue, securityClients.Contains(row.Field(Of Integer?)(Fields.CLIENTID)), True), True))
-                           Select row)
+                           Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for Movement_CheckInMovedFromConveyorWebList", ex)
         End Try

@@ -205,7 +205,7 @@ Namespace Silos.Movement_List
                     ' null Integer? gives Nothing, and Where treats that as false. The serial
                     ' number comparison ignores case, and a NULL serial is read as an empty
                     ' string, so a filter of "abc1" matches "ABC1".
-                    filteredRows = From row In Me.MasterData
+                    filteredRows = (From row In Me.MasterData
                                    Where (item.AssetModelID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETMODELID) = item.AssetModelID) AndAlso
                                   (item.AssetSerialNo Is Nothing OrElse If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper() = item.AssetSerialNo.ToUpper()) AndAlso
                                   (item.AssetTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETTYPEID) = item.AssetTypeID) AndAlso
@@ -220,7 +220,7 @@ Namespace Silos.Movement_List
                                   (item.ModelGroupID Is Nothing OrElse row.Field(Of Integer?)(Fields.MODELGROUPID) = item.ModelGroupID) AndAlso
                                   (item.WorkflowTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.WORKFLOWTYPEID) = item.WorkflowTypeID) AndAlso
                                   (item.ServiceContractID Is Nothing OrElse row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = item.ServiceContractID)
-                                   Select row
+                                   Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for Movement_List", ex)
                 End Try

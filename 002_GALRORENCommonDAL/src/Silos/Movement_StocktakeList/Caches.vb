@@ -106,13 +106,13 @@ Public Class CacheItem
         ' Nothing keeps every row. Otherwise only rows whose STOCKTAKESTOCKLOCATIONID equals the
         ' filter are kept, and a row with a Nothing location never matches. For example, filter 7
         ' over locations 7, 7 and 9 keeps two rows.
-        rows = From row As DataRow In Me.MasterData
+        rows = (From row As DataRow In Me.MasterData
                Where If(CacheItem.StocktakeStockLocationID Is Nothing = False,
                         If(CacheItem.StocktakeStockLocationID Is Nothing = True,
                            False,
                            row.Field(Of System.Nullable(Of Integer))(Fields.STOCKTAKESTOCKLOCATIONID) = CacheItem.StocktakeStockLocationID),
                         True)
-               Select row
+               Select row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for Movement_StocktakeList", ex)
       End Try

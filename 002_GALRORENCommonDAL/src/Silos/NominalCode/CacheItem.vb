@@ -61,7 +61,7 @@ Namespace Silos.NominalCode
         Try
           ReturnData = (From row In MasterData
                         Where (Not (ci.IsActive) OrElse (ci.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE)))
-                        Select row)
+                        Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for NominalCode", ex)
         End Try

@@ -94,10 +94,10 @@ Namespace Silos.PermissionType
 				Try
 					' True keeps only rows whose ISNOTREADONLY is True; a Nothing ID keeps every
 					' ID.
-					rows = From row In MasterData.AsEnumerable _
+					rows = (From row In MasterData.AsEnumerable _
 					Where (Not ci.IsNotReadOnly OrElse (ci.IsNotReadOnly AndAlso row.Field(Of Boolean)(Fields.ISNOTREADONLY))) _
 					AndAlso (ci.PermissionTypeID Is Nothing OrElse (ci.PermissionTypeID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.PERMISSIONTYPEID) = ci.PermissionTypeID)) _
-					Select row
+					Select row).ToList()
 				Catch ex As Exception
 					Throw New Exception("Linq filtering exception for PermissionType", ex)
 				End Try

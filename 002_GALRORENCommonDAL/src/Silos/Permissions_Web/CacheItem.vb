@@ -64,7 +64,7 @@ Public Class CacheItem
 				Try
 					filteredData = (From row In Me.MasterData Where True _
 									AndAlso (outItem.UserRoleID Is Nothing OrElse outItem.UserRoleID = row.Field(Of Integer?)(Fields.USERROLEID))
-											).Select(Function(row) row)
+											).Select(Function(row) row).ToList()
 				Catch ex As Exception
 					Throw New Exception("Linq filtering exception for Permissions_Web", ex)
 				End Try

@@ -63,10 +63,10 @@ Namespace Silos.PickListItem_List
                 Dim rawFilteredTable As IEnumerable(Of DataRow)
                 Try
                     ' A row with a null status never matches a given status. The query runs
-                    ' lazily, when Count and CopyToDataTable are reached below.
-                    rawFilteredTable = From row In Me.MasterData
+                    ' here (ToList), inside the Try, before Count and CopyToDataTable below.
+                    rawFilteredTable = (From row In Me.MasterData
                                 Where (item.PickListItemStatusID Is Nothing OrElse If(item.PickListItemStatusID Is Nothing, False, row.Field(Of Integer?)(Fields.PICKLISTITEMSTATUSID) = item.PickListItemStatusID))
-                                Select row
+                                Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for PickListItem_List", ex)
                 End Try

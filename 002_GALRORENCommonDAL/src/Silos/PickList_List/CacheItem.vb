@@ -114,14 +114,14 @@ Namespace Silos.PickList_List
                 Try
                     ' A DBNull column gives Nothing, and Nothing = 5 yields Nothing, which Where
                     ' treats as False. Such rows therefore drop out whenever that filter is set.
-                    ' The query is deferred: rows are only read at dr.Count and CopyToDataTable
-                    ' below.
-                    dr = From row In MasterData.AsEnumerable Where _
+                    ' ToList reads the rows here, inside the Try, before dr.Count and
+                    ' CopyToDataTable below.
+                    dr = (From row In MasterData.AsEnumerable Where _
                                                             (FromLocationID Is Nothing OrElse row.Field(Of System.Nullable(Of Int32))(Fields.FROMLOCATIONID) = FromLocationID) _
                                                             AndAlso (ToLocationID Is Nothing OrElse row.Field(Of System.Nullable(Of Int32))(Fields.TOLOCATIONID) = ToLocationID) _
                                                             AndAlso (FromStockLocationID Is Nothing OrElse row.Field(Of System.Nullable(Of Int32))(Fields.FROMSTOCKLOCATIONID) = FromStockLocationID) _
                                                             AndAlso (ToStockLocationID Is Nothing OrElse row.Field(Of System.Nullable(Of Int32))(Fields.TOSTOCKLOCATIONID) = ToStockLocationID)
-                                                Select row
+                                                Select row).ToList()
 
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for PickList_List", ex)

@@ -63,11 +63,11 @@ Public Class CacheItem
     If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
       Dim row As IEnumerable(Of DataRow)
       Try
-        ' The query runs lazily when row.Count is read below, so this Try only covers building it.
-        row = From row1 In Me.MasterData Where
+        ' ToList runs the query here, so this Try covers reading the rows, not only building it.
+        row = (From row1 In Me.MasterData Where
               (RemoteServerID Is Nothing OrElse ((Not RemoteServerID Is Nothing) AndAlso row1.Field(Of Integer?)(Fields.REMOTESERVERID) = RemoteServerID)) AndAlso
               (ServerTypeID Is Nothing OrElse ((Not ServerTypeID Is Nothing) AndAlso row1.Field(Of Integer?)(Fields.SERVERTYPEID) = ServerTypeID))
-        Select row1
+        Select row1).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for RemoteServer", ex)
       End Try

@@ -63,7 +63,7 @@ Namespace Silos.RepatAssetAction_List
         Try
           ' A Nothing filter matches every row, so a request without owner or status keeps the
           ' whole cached list.
-          resultData = (From row In Me.MasterData Where (result.OwnerClientID Is Nothing OrElse (result.OwnerClientID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.OWNERCLIENTID) = result.OwnerClientID)) AndAlso (result.ImportStatusID Is Nothing OrElse (result.ImportStatusID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.IMPORTSTATUSID) = result.ImportStatusID)) Select row)
+          resultData = (From row In Me.MasterData Where (result.OwnerClientID Is Nothing OrElse (result.OwnerClientID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.OWNERCLIENTID) = result.OwnerClientID)) AndAlso (result.ImportStatusID Is Nothing OrElse (result.ImportStatusID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.IMPORTSTATUSID) = result.ImportStatusID)) Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for RepatAssetAction_List", ex)
         End Try

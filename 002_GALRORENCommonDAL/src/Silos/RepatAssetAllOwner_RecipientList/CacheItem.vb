@@ -59,7 +59,7 @@ Public Class CacheItem
             Try
                 ' When the flag is False every row is kept; when it is True only rows whose
                 ' ISEXTERNAL is true are kept.
-                tmp = MasterData.AsEnumerable.Where(Function(row) (Not otpt.IsExternal OrElse (otpt.IsExternal AndAlso row.Field(Of Boolean)(Fields.ISEXTERNAL)))).Select(Function(row) row)
+                tmp = MasterData.AsEnumerable.Where(Function(row) (Not otpt.IsExternal OrElse (otpt.IsExternal AndAlso row.Field(Of Boolean)(Fields.ISEXTERNAL)))).Select(Function(row) row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for RepatAssetAllOwner_RecipientList", ex)
             End Try

@@ -70,10 +70,10 @@ Namespace Silos.RepatAsset_SuggestedOwnerRecipientList
         Dim results As IEnumerable(Of DataRow)
         Try
           results =
-            From row In MasterData
+            (From row In MasterData
             Where (Not cacheItem.IsExternal _
                    OrElse cacheItem.IsExternal AndAlso row.Field(Of Boolean)(Fields.ISEXTERNAL))
-            Select row
+            Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for RepatAsset_SuggestedOwnerRecipientList", ex)
         End Try

@@ -364,7 +364,7 @@ Namespace Silos.ReportFile
           ' rows where that column is null, because a null comparison is not True. A True flag
           ' keeps only rows with that column true, while a False flag does not filter at all.
           results =
-            From row In MasterData
+            (From row In MasterData
             Where (Not WebUID.HasValue _
                    OrElse Not row.Field(Of Integer?)(Fields.CLIENTID).HasValue _
                    OrElse assignedClients.Contains(row.Field(Of Integer?)(Fields.CLIENTID))) _
@@ -378,7 +378,7 @@ Namespace Silos.ReportFile
                        OrElse Not cacheItem.IsWeek OrElse row.Field(Of Boolean)(Fields.ISWEEK)) _
               AndAlso (Not cacheItem.IsActive _
                        OrElse Not cacheItem.IsActive OrElse row.Field(Of Boolean)(Fields.ISACTIVE))
-            Select row
+            Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for ReportFile", ex)
         End Try

@@ -103,7 +103,7 @@ Partial Public Class CacheItem : Inherits Framework.CacheItem
                          Where
                          Not newItem.IsActive OrElse (newItem.IsActive AndAlso
                          row.Field(Of Boolean)(Fields.ISACTIVE))
-                         Select row)
+                         Select row).ToList()
                 Catch ex As System.Exception
                     Throw New Exception("Linq filtering exception for ReturnReason", ex)
                 End Try

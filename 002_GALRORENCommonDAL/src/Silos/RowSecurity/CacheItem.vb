@@ -136,7 +136,7 @@ Namespace Silos.RowSecurity
                          row.Field(Of Boolean)(Fields.ISFULLACCESS))) AndAlso
                          (Not newItem.IsNotAccessDenied OrElse (newItem.IsNotAccessDenied AndAlso
                          row.Field(Of Boolean)(Fields.ISNOTACCESSDENIED)))
-                         Select row)
+                         Select row).ToList()
                 Catch ex As System.Exception
                     Throw New Exception("Linq filtering exception for RowSecurity", ex)
                 End Try

@@ -70,7 +70,7 @@ Namespace Silos.SalesOrderLineFile
               securityClientIDs.Contains(CType(row.Field(Of Integer?)(SalesOrderLineFile.Fields.CLIENTID), Integer?))
           )
             Select row
-          )
+          ).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for SalesOrderLineFile", ex)
         End Try

@@ -82,7 +82,7 @@ Public Class CacheItem
                     (newItem.IsTriageRefurbishment = False OrElse (newItem.IsTriageRefurbishment AndAlso row.Field(Of Boolean)(Fields.ISTRIAGEREFURBISHMENT)))
                 )
                         Select row
-                        )
+                        ).ToList()
 
             Catch ex As Exception
                 Throw New Exception($"Linq filtering exception for SalesOrderLine_AdditionalAsset_ReportList", ex)

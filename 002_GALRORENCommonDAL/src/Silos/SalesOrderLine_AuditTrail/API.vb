@@ -189,9 +189,9 @@ CreateParameter("AssetID", SqlDbType.Int, ParameterDirection.Input, AssetID)
                     ' Field(Of Integer?) yields Nothing for DBNull, and comparing Nothing is never
                     ' True. So when a line is requested, rows with no SALESORDERLINEID are
                     ' dropped.
-                    rows = From row In MasterData.AsEnumerable
+                    rows = (From row In MasterData.AsEnumerable
                            Where Not clone.SalesOrderLineID.HasValue OrElse row.Field(Of Integer?)(Fields.SALESORDERLINEID) = clone.SalesOrderLineID
-                           Select row
+                           Select row).ToList()
 
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for SalesOrderLine_AuditTrail", ex)

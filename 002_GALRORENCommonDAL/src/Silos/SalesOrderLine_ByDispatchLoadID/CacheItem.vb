@@ -74,7 +74,7 @@ Public Class CacheItem
             Try
                 ' A Nothing filter value matches every row. A row holding DBNull in a filtered
                 ' column passes only when that filter is Nothing.
-                dr = (From row In MasterData Where (row.Field(Of Integer?)(Fields.ASSETMODELID) = i.AssetModelID OrElse i.AssetModelID Is Nothing) AndAlso (row.Field(Of Integer?)(Fields.ASSETTYPEID) = i.AssetTypeID OrElse i.AssetTypeID Is Nothing) AndAlso (row.Field(Of Integer?)(Fields.DISPATCHTOCLIENTID) = i.DispatchToClientID OrElse i.DispatchToClientID Is Nothing) Select row)
+                dr = (From row In MasterData Where (row.Field(Of Integer?)(Fields.ASSETMODELID) = i.AssetModelID OrElse i.AssetModelID Is Nothing) AndAlso (row.Field(Of Integer?)(Fields.ASSETTYPEID) = i.AssetTypeID OrElse i.AssetTypeID Is Nothing) AndAlso (row.Field(Of Integer?)(Fields.DISPATCHTOCLIENTID) = i.DispatchToClientID OrElse i.DispatchToClientID Is Nothing) Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for SalesOrderLine_ByDispatchLoadID", ex)
             End Try

@@ -78,14 +78,14 @@ Namespace Silos.SalesOrderLine_ByDispatchOrderID
         Dim LinqCandidates As IEnumerable(Of DataRow)
         Try
 
-          ' The query is deferred, so rows are only read when they are counted and copied below. A
+          ' ToList reads the rows here, inside the Try, before they are counted and copied below. A
           ' row whose column is DBNull gives a Nothing comparison, which Where treats as False.
           ' Such rows are dropped whenever that column is filtered.
-          LinqCandidates = From row As DataRow In MasterData
+          LinqCandidates = (From row As DataRow In MasterData
                            Where (Revised.AssetTypeID Is Nothing OrElse (Not Revised.AssetTypeID Is Nothing AndAlso row.Field(Of Integer?)(Fields.ASSETTYPEID) = Revised.AssetTypeID)) AndAlso
                                  (Revised.AssetModelID Is Nothing OrElse (Not Revised.AssetModelID Is Nothing AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = Revised.AssetModelID)) AndAlso
                                  (Revised.DispatchApprovedStatusID Is Nothing OrElse (Not Revised.DispatchApprovedStatusID Is Nothing AndAlso row.Field(Of Integer?)(Fields.DISPATCHAPPROVEDSTATUSID) = Revised.DispatchApprovedStatusID))
-                           Select row
+                           Select row).ToList()
 
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for SalesOrderLine_ByDispatchOrderID", ex)

@@ -86,14 +86,14 @@ Public Class CacheItem
 			Dim filteredData As IEnumerable(Of DataRow)
 
 			Try
-				' Where is lazy: rows are read at Count and CopyToDataTable below, so Field errors
-				' surface there. A DBNull difference flag throws only when the request asks for
+				' ToList reads the rows here, inside the Try, so Field errors surface and are
+				' wrapped here. A DBNull difference flag throws only when the request asks for
 				' differences.
 				filteredData = MasterData.AsEnumerable.Where(Function(row) _
 												  (newCi.SalesOrderID Is Nothing OrElse row.Field(Of Integer?)(Fields.SALESORDERID) = newCi.SalesOrderID) _
 												  AndAlso (newCi.ConsignmentClientID Is Nothing OrElse row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = newCi.ConsignmentClientID) _
 												  AndAlso (Not newCi.IsServiceContractDiff OrElse (newCi.IsServiceContractDiff AndAlso row.Field(Of Boolean)(Fields.ISSERVICECONTRACTDIFF))) _
-												  ).Select(Function(row) row)
+												  ).Select(Function(row) row).ToList()
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for SalesOrderLine_CheckInChangeList", ex)
 			End Try

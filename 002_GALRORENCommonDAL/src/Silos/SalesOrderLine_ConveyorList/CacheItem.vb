@@ -90,7 +90,7 @@ Namespace Silos.SalesOrderLine_ConveyorList
         Try
           ' A filter left as Nothing accepts every row. Serial numbers compare case-insensitively,
           ' and a NULL serial is treated as "". For example, "ab12" matches "AB12".
-          rows = From row In Me.MasterData
+          rows = (From row In Me.MasterData
                  Where
                     (
                       If(
@@ -144,12 +144,12 @@ Namespace Silos.SalesOrderLine_ConveyorList
                         True
                       )
                     )
-                 Select row
+                 Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for SalesOrderLine_ConveyorList", ex)
         End Try
 
-        ' The query is deferred, so it actually runs here, when rows are counted and copied.
+        ' The query has already run inside the Try; the rows here are counted and copied.
         If rows IsNot Nothing AndAlso rows.Count > 0 Then
           result.MasterData = rows.CopyToDataTable
         Else

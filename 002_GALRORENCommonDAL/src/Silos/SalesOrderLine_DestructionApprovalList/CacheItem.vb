@@ -189,7 +189,7 @@ Namespace Silos.SalesOrderLine_DestructionApprovalList
                     ' values ignoring case, reading a null column as an empty string. For example,
                     ' filter "ab12" matches "AB12" but not "AB123", and filter "" matches a null
                     ' serial.
-                    rows = From row In Me.MasterData
+                    rows = (From row In Me.MasterData
                            Where (If(Not cacheItemReturn.AssetModelID.HasValue, True, (row.Field(Of Integer?)(Fields.ASSETMODELID) = cacheItemReturn.AssetModelID))) AndAlso
                            (If(cacheItemReturn.AssetSerialNo Is Nothing, True, (cacheItemReturn.AssetSerialNo IsNot Nothing AndAlso If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper = cacheItemReturn.AssetSerialNo.ToUpper))) AndAlso
                            (If(Not cacheItemReturn.AssetStatusID.HasValue, True, (row.Field(Of Integer?)(Fields.ASSETSTATUSID) = cacheItemReturn.AssetStatusID))) AndAlso
@@ -201,7 +201,7 @@ Namespace Silos.SalesOrderLine_DestructionApprovalList
                            (If(Not cacheItemReturn.OriginatorClientID.HasValue, True, (row.Field(Of Integer?)(Fields.ORIGINATORCLIENTID) = cacheItemReturn.OriginatorClientID))) AndAlso
                            (If(Not cacheItemReturn.CriticalFailureCategoryID.HasValue, True, (row.Field(Of Integer?)(Fields.CRITICALFAILURECATEGORYID) = cacheItemReturn.CriticalFailureCategoryID))) AndAlso
                            (If(Not cacheItemReturn.CompositeOwnerClientID.HasValue, True, (row.Field(Of Integer?)(Fields.COMPOSITEOWNERCLIENTID) = cacheItemReturn.CompositeOwnerClientID)))
-                           Select row
+                           Select row).ToList()
 
                 Catch ex As Exception
 
@@ -210,8 +210,8 @@ Namespace Silos.SalesOrderLine_DestructionApprovalList
                 End Try
 
                 ' CopyToDataTable throws on an empty sequence, so when nothing matches, an empty
-                ' clone with the same columns is used instead. Count runs the query once and
-                ' CopyToDataTable runs it again.
+                ' clone with the same columns is used instead. Count and CopyToDataTable read
+                ' the list that the query built inside the Try.
                 If rows IsNot Nothing AndAlso rows.Count > 0 Then
                     cacheItemReturn.MasterData = rows.CopyToDataTable
                 Else

@@ -78,11 +78,11 @@ Namespace Silos.SalesOrderLine_DestructionApproved_ReportList
         Try
           ' A False flag leaves that column unfiltered, and True keeps rows whose column is True.
           ' Example: IsDisposal True with IsTriageRefurbishment False keeps every disposal row.
-          query = From row In MasterData.AsEnumerable
+          query = (From row In MasterData.AsEnumerable
                   Where (Not newCacheItem.IsDisposal OrElse (newCacheItem.IsDisposal AndAlso row.Field(Of Boolean)(Fields.ISDISPOSAL))) _
                         AndAlso
                         (Not newCacheItem.IsTriageRefurbishment OrElse (newCacheItem.IsTriageRefurbishment AndAlso row.Field(Of Boolean)(Fields.ISTRIAGEREFURBISHMENT)))
-                  Select row
+                  Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for SalesOrderLine_DestructionApproved_ReportList", ex)
         End Try

@@ -183,13 +183,13 @@ Namespace Silos.SalesOrderLine_DispatchApprovalList
                                                     (newCacheItem.ReturnReasonID Is Nothing OrElse row.Field(Of Integer?)(Fields.ReturnReasonID) = newCacheItem.ReturnReasonID) AndAlso
                                                     (newCacheItem.ModelGroupID Is Nothing OrElse row.Field(Of Integer?)(Fields.ModelGroupID) = newCacheItem.ModelGroupID) AndAlso
                                                     (newCacheItem.WorkflowTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.WorkflowTypeID) = newCacheItem.WorkflowTypeID) AndAlso
-                                                    (newCacheItem.ServiceContractID Is Nothing OrElse row.Field(Of Integer?)(Fields.ServiceContractID) = newCacheItem.ServiceContractID) Select row)
+                                                    (newCacheItem.ServiceContractID Is Nothing OrElse row.Field(Of Integer?)(Fields.ServiceContractID) = newCacheItem.ServiceContractID) Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for SalesOrderLine_DispatchApprovalList", ex)
                 End Try
 
-                ' The query runs when rows is enumerated. Count and CopyToDataTable each run it
-                ' over MasterData.
+                ' The query has already run inside the Try. Count and CopyToDataTable read the
+                ' list.
                 If rows IsNot Nothing AndAlso rows.Count > 0 Then
                     newCacheItem.MasterData = rows.CopyToDataTable()
                 Else

@@ -111,14 +111,14 @@ Public Class CacheItem
         If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then   'Apply the search parameters...
             Dim source As IEnumerable(Of DataRow)
             Try
-                ' The query is lazy. Rows are read only when source is counted and copied below,
-                ' so errors from row.Field, such as a DBNull flag, arise there and not inside this
-                ' Try.
-                source = From row In Me.MasterData
+                ' ToList reads the rows here, before source is counted and copied below, so
+                ' errors from row.Field, such as a DBNull flag, arise inside this Try and are
+                ' wrapped.
+                source = (From row In Me.MasterData
                          Where _
                             (Not retItem.IsDisposal OrElse (retItem.IsDisposal AndAlso row.Field(Of Boolean)(Fields.ISDISPOSAL))) AndAlso _
                             (Not retItem.IsTriageRefurbishment OrElse (retItem.IsTriageRefurbishment AndAlso row.Field(Of Boolean)(Fields.ISTRIAGEREFURBISHMENT)))
-                         Select row
+                         Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for SalesOrderLine_ExpectedAsset_ReportList", ex)
             End Try

@@ -151,7 +151,7 @@ Namespace Silos.SalesOrderLine_ForeignAssetConfirmedList
 						(ci.ForeignAssetStatusID Is Nothing OrElse (
 							ci.ForeignAssetStatusID IsNot Nothing AndAlso
 							row.Field(Of Integer?)(Fields.FOREIGNASSETSTATUSID) = ci.ForeignAssetStatusID))
-					 Select row)
+					 Select row).ToList()
 				Catch ex As Exception
 					Throw New Exception(
 					 "Linq filtering exception for SalesOrderLine_ForeignAssetConfirmedList", ex)

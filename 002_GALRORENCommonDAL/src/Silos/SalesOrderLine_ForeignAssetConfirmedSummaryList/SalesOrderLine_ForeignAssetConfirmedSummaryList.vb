@@ -84,10 +84,10 @@ Namespace Silos.SalesOrderLine_ForeignAssetConfirmedSummaryList
                         (Not cacheItem.OriginatorClientID.HasValue OrElse (cacheItem.OriginatorClientID.HasValue AndAlso row.Field(Of Nullable(Of Integer))(Fields.ORIGINATORCLIENTID) = cacheItem.OriginatorClientID)) AndAlso
         (Not (cacheItem.HasOriginatorEmailNotSent) OrElse (cacheItem.HasOriginatorEmailNotSent AndAlso row.Field(Of Boolean)(Fields.HASORIGINATOREMAILNOTSENT))) AndAlso
         (Not (cacheItem.HasActiveForeignAssetRecipient) OrElse (cacheItem.HasActiveForeignAssetRecipient AndAlso row.Field(Of Boolean)(Fields.HASACTIVEFOREIGNASSETRECIPIENT)))
-        Select row)
+        Select row).ToList()
         Catch ex As Exception
-          ' The query is only built here. Rows are read when linqData is enumerated below, which
-          ' happens outside this Try.
+          ' ToList runs the query here, so rows are read inside this Try, not when linqData is
+          ' read below.
           Throw New Exception("Linq filtering exception for SalesOrderLine_ForeignAssetConfirmedSummaryList", ex)
         End Try
         ' CopyToDataTable throws on an empty sequence. When no row matches, Clone gives a table

@@ -150,12 +150,12 @@ Namespace Silos.SalesOrderLine_ForeignAssetDecisionInProgressList
                     ' A Nothing filter passes every row. A set filter keeps only rows equal to it,
                     ' and rows with a null in that column drop out because the comparison yields
                     ' Nothing.
-                    rows = From row In MasterData
+                    rows = (From row In MasterData
                            Where (If(NewCacheItem.AssetModelID Is Nothing, True, row.Field(Of Integer?)(Fields.ASSETMODELID) = NewCacheItem.AssetModelID)) _
                  AndAlso (If(NewCacheItem.AssetTypeID Is Nothing, True, row.Field(Of Integer?)(Fields.ASSETTYPEID) = NewCacheItem.AssetTypeID)) _
                  AndAlso (If(NewCacheItem.ForeignAssetActionTextID Is Nothing, True, row.Field(Of Integer?)(Fields.FOREIGNASSETACTIONTEXTID) = NewCacheItem.ForeignAssetActionTextID)) _
                  AndAlso (If(NewCacheItem.CompositeBadgeLabelClientID Is Nothing, True, row.Field(Of Integer?)(Fields.COMPOSITEBADGELABELCLIENTID) = NewCacheItem.CompositeBadgeLabelClientID))
-                           Select row
+                           Select row).ToList()
                 Catch ex As Exception
                     Throw (New Exception("Linq filtering exception for SalesOrderLine_ForeignAssetDecisionInProgressList", ex))
                 End Try

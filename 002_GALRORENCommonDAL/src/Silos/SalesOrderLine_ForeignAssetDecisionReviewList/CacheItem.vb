@@ -118,8 +118,8 @@ Namespace Silos.SalesOrderLine_ForeignAssetDecisionReviewList
                     ' Nothing and Where treats that as False. Serial numbers are compared
                     ' case-insensitively, and a NULL serial counts as "". For example, "ab12"
                     ' matches "AB12", and "" matches rows whose serial is NULL or empty. The query
-                    ' is lazy: it runs when rows.Count and CopyToDataTable enumerate it.
-                    rows = From row In MasterData
+                    ' runs here (ToList), inside the Try, not at rows.Count and CopyToDataTable.
+                    rows = (From row In MasterData
                            Where (Not result.AssetModelID.HasValue OrElse (result.AssetModelID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = result.AssetModelID)) AndAlso
                                  (result.AssetSerialNo Is Nothing OrElse (result.AssetSerialNo IsNot Nothing AndAlso If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper() = result.AssetSerialNo.ToUpper())) AndAlso
                                  (Not result.AssetStatusID.HasValue OrElse (result.AssetStatusID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETSTATUSID) = result.AssetStatusID)) AndAlso
@@ -129,7 +129,7 @@ Namespace Silos.SalesOrderLine_ForeignAssetDecisionReviewList
                                  (Not result.ForeignAssetDecisionID.HasValue OrElse (result.ForeignAssetDecisionID.HasValue AndAlso row.Field(Of Integer?)(Fields.FOREIGNASSETDECISIONID) = result.ForeignAssetDecisionID)) AndAlso
                                  (Not result.LocationID.HasValue OrElse (result.LocationID.HasValue AndAlso row.Field(Of Integer?)(Fields.LOCATIONID) = result.LocationID)) AndAlso
                                  (Not result.ServiceContractID.HasValue OrElse (result.ServiceContractID.HasValue AndAlso row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = result.ServiceContractID))
-                           Select row
+                           Select row).ToList()
                     '                       using a select to handle skim type properties
                 Catch ex As Exception
                     ' The original exception is kept as the inner exception so the failing column

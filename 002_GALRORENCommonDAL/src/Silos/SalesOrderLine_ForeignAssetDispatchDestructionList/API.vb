@@ -230,9 +230,9 @@ Namespace Silos.SalesOrderLine_ForeignAssetDispatchDestructionList
         Dim result As IEnumerable(Of DataRow)
         Try
           ' A Nothing client ID keeps every row.
-          result = From row As DataRow In Me.MasterData
+          result = (From row As DataRow In Me.MasterData
                    Where If(cacheItem.OriginatorClientID Is Nothing, True, row.Field(Of Integer?)(Fields.ORIGINATORCLIENTID) = cacheItem.OriginatorClientID)
-                   Select row
+                   Select row).ToList()
         Catch ex As Exception
           Throw New System.Exception($"Linq filtering exception for {NameOf(SalesOrderLine_ForeignAssetDispatchDestructionList)}", ex)
         End Try

@@ -69,11 +69,11 @@ Public Class CacheItem
       Try
         ' Each criterion applies only when set. A null client or a False flag keeps every row; a
         ' True flag keeps only rows whose column is True.
-        results = From row In MasterData.AsEnumerable
+        results = (From row In MasterData.AsEnumerable
                   Where (Not item.ConsignmentClientID.HasValue OrElse (item.ConsignmentClientID.HasValue AndAlso row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = item.ConsignmentClientID)) AndAlso
                         (Not item.HasConsignmentEmailNotSent OrElse (item.HasConsignmentEmailNotSent AndAlso row.Field(Of Boolean)(Fields.HASCONSIGNMENTEMAILNOTSENT))) AndAlso
                         (Not item.HasActiveForeignAssetRecipient OrElse (item.HasActiveForeignAssetRecipient AndAlso row.Field(Of Boolean)(Fields.HASACTIVEFOREIGNASSETRECIPIENT)))
-                  Select row
+                  Select row).ToList()
       Catch ex As Exception
         Throw New Exception($"Linq filtering exception for SalesOrderLine_ForeignAssetPendingSummaryList", ex)
       End Try

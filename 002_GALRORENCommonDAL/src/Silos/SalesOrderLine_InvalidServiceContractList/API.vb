@@ -175,9 +175,9 @@ Public Class CacheItem
 				' A requested ID of Nothing keeps every row. Otherwise a row whose client column
 				' is Nothing never matches, because comparing Nothing gives Nothing rather than
 				' True.
-				rows = From row In MasterData.AsEnumerable()
+				rows = (From row In MasterData.AsEnumerable()
 				       Where (filteredItem.ConsignmentClientID Is Nothing OrElse (filteredItem.ConsignmentClientID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = filteredItem.ConsignmentClientID))
-				       Select row
+				       Select row).ToList()
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for SalesOrderLine_InvalidServiceContractList", ex)
 			End Try

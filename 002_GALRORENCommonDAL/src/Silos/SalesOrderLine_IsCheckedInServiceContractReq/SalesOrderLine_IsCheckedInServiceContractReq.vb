@@ -133,7 +133,7 @@ Public Class CacheItem
                 ' that as false. Serials compare without regard to case, and a null serial reads
                 ' as an empty string: "ab12" matches "AB12", and "" matches rows with a null
                 ' serial.
-                dr = From row In MasterData
+                dr = (From row In MasterData
                      Where
                      (AssetModelID Is Nothing OrElse (AssetModelID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = AssetModelID)) _
                      AndAlso
@@ -146,13 +146,13 @@ Public Class CacheItem
                      (ManufacturerID Is Nothing OrElse (ManufacturerID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.MANUFACTURERID) = ManufacturerID)) _
                      AndAlso
                      (ReturnReasonID Is Nothing OrElse (ReturnReasonID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.RETURNREASONID) = ReturnReasonID))
-                     Select row
+                     Select row).ToList()
 
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for SalesOrderLine_IsCheckedInServiceContractReq", ex)
             End Try
 
-            ' The query runs here, once for Count and again for the copy. CopyToDataTable throws
+            ' The query has already run inside the Try; Count and the copy read the list. CopyToDataTable throws
             ' on an empty sequence, hence this check.
             If Not dr Is Nothing AndAlso dr.Count > 0 Then
                 IC.MasterData = dr.CopyToDataTable

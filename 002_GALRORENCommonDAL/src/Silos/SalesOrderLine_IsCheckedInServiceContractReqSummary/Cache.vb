@@ -135,16 +135,16 @@ Public Class CacheItem
 				' A filter with no value matches every row. A set filter matches only equal IDs,
 				' so DBNull rows never match it. Example: AssetTypeID 3 with no client keeps every
 				' ASSETTYPEID 3 row, whatever its client.
-				rows = From row In MasterData
+				rows = (From row In MasterData
 									 Where _
 																 ((Not newitem.AssetTypeID.HasValue OrElse (newitem.AssetTypeID.HasValue AndAlso row.Field(Of Nullable(Of Integer))(Fields.ASSETTYPEID) = newitem.AssetTypeID)) AndAlso _
 													(Not newitem.ConsignmentClientID.HasValue OrElse (newitem.ConsignmentClientID.HasValue AndAlso row.Field(Of Nullable(Of Integer))(Fields.CONSIGNMENTCLIENTID) = newitem.ConsignmentClientID)))
-									 Select row
+									 Select row).ToList()
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for SalesOrderLine_IsCheckedInServiceContractReqSummary", ex)
 			End Try
 
-			' The query runs when counted here and again inside CopyToDataTable. CopyToDataTable
+			' The query has already run inside the Try; Count and CopyToDataTable read the list. CopyToDataTable
 			' throws on an empty sequence, so no matches fall back to an empty Clone that keeps
 			' the column schema.
 			If rows IsNot Nothing AndAlso rows.Count > 0 Then

@@ -84,13 +84,13 @@ Public Class CacheItem
           Dim filteredRows As IEnumerable(Of DataRow)
           Try
               ' For example, AssetStatusID 3 keeps only rows whose ASSETSTATUSID is 3, while
-              ' Nothing keeps every row. The query is deferred: rows are read and Field
-              ' conversions run only when Count and CopyToDataTable enumerate it below.
-              filteredRows = From row In Me.MasterData
+              ' Nothing keeps every row. ToList runs the query here: rows are read and Field
+              ' conversions run inside the Try, not at Count and CopyToDataTable below.
+              filteredRows = (From row In Me.MasterData
                              Where (Not filteredCacheItem.AssetStatusID.HasValue OrElse row.Field(Of Integer?)(Fields.ASSETSTATUSID) = filteredCacheItem.AssetStatusID) AndAlso
                                    (Not filteredCacheItem.OriginalServiceContractID.HasValue OrElse row.Field(Of Integer?)(Fields.ORIGINALSERVICECONTRACTID) = filteredCacheItem.OriginalServiceContractID) AndAlso
                                    (Not filteredCacheItem.OriginalServiceTypeID.HasValue OrElse row.Field(Of Integer?)(Fields.ORIGINALSERVICETYPEID) = filteredCacheItem.OriginalServiceTypeID)
-                             Select row
+                             Select row).ToList()
 
           Catch ex As Exception
               Throw New Exception("Linq filtering exception for SalesOrderLine_List", ex)

@@ -113,9 +113,9 @@ Public Class CacheItem
             Try
                 ' Integer filters never match a row whose column is null. String filters ignore
                 ' case, and a null column counts as "", so an empty filter string matches null or
-                ' empty values only. The query runs lazily, so errors from row.Field surface at
-                ' result.Count or CopyToDataTable below rather than in this Try.
-                result = From row In MasterData Where
+                ' empty values only. ToList runs the query here, so errors from row.Field surface
+                ' in this Try rather than at result.Count or CopyToDataTable below.
+                result = (From row In MasterData Where
                 (Not newItem.AssetModelID.HasValue OrElse (newItem.AssetModelID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = newItem.AssetModelID)) AndAlso
                 (newItem.AssetSerialNo Is Nothing OrElse (newItem.AssetSerialNo IsNot Nothing AndAlso (row.Field(Of String)(Fields.ASSETSERIALNO) & "").ToUpper = newItem.AssetSerialNo.ToUpper)) AndAlso
                 (Not newItem.AssetStatusID.HasValue OrElse (newItem.AssetStatusID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETSTATUSID) = newItem.AssetStatusID)) AndAlso
@@ -124,7 +124,7 @@ Public Class CacheItem
                 (Not newItem.ManufacturerID.HasValue OrElse (newItem.ManufacturerID.HasValue AndAlso row.Field(Of Integer?)(Fields.MANUFACTURERID) = newItem.ManufacturerID)) AndAlso
                 (Not newItem.OwnerClientID.HasValue OrElse (newItem.OwnerClientID.HasValue AndAlso row.Field(Of Integer?)(Fields.OWNERCLIENTID) = newItem.OwnerClientID)) AndAlso
                 (newItem.StockLayerStockLocationName Is Nothing OrElse (newItem.StockLayerStockLocationName IsNot Nothing AndAlso (row.Field(Of String)(Fields.STOCKLAYERSTOCKLOCATIONNAME) & "").ToUpper = newItem.StockLayerStockLocationName.ToUpper))
-                Select row
+                Select row).ToList()
 
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for SalesOrderLine_MissingFileRefID", ex)

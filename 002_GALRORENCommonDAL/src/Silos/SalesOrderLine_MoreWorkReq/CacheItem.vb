@@ -126,7 +126,7 @@ Namespace Silos.SalesOrderLine_MoreWorkReq
             If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
                 Dim filteredRows As IEnumerable(Of DataRow)
                 Try
-                    filteredRows = From row In Me.MasterData
+                    filteredRows = (From row In Me.MasterData
                                    Where (If(CacheItemInstance.AssetModelID Is Nothing, True, row.Field(Of Integer?)(Fields.ASSETMODELID) = CacheItemInstance.AssetModelID)) _
                                    AndAlso (CacheItemInstance.AssetSerialNo Is Nothing OrElse If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper = CacheItemInstance.AssetSerialNo.ToUpper) _
                                    AndAlso (If(CacheItemInstance.AssetTypeID Is Nothing, True, row.Field(Of Integer?)(Fields.ASSETTYPEID) = CacheItemInstance.AssetTypeID)) _
@@ -142,7 +142,7 @@ Namespace Silos.SalesOrderLine_MoreWorkReq
                                    AndAlso (If(CacheItemInstance.ModelGroupID Is Nothing, True, row.Field(Of Integer?)(Fields.MODELGROUPID) = CacheItemInstance.ModelGroupID)) _
                                    AndAlso (If(CacheItemInstance.WorkflowTypeID Is Nothing, True, row.Field(Of Integer?)(Fields.WORKFLOWTYPEID) = CacheItemInstance.WorkflowTypeID)) _
                                    AndAlso (If(CacheItemInstance.ServiceContractID Is Nothing, True, row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = CacheItemInstance.ServiceContractID))
-                                   Select row
+                                   Select row).ToList()
                 Catch Ex As Exception
                     Throw New Exception("Linq filtering exception for SalesOrderLine_MoreWorkReq", Ex)
                 End Try

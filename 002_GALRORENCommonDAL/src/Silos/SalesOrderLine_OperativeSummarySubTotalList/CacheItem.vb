@@ -102,16 +102,16 @@ Namespace Silos.SalesOrderLine_OperativeSummarySubTotalList
             If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
                 Dim AppliedData As IEnumerable(Of DataRow)
                 Try
-                    ' The query is deferred. It only runs when Count and CopyToDataTable enumerate
-                    ' it below.
-                    AppliedData = From row In MasterData Where
+                    ' ToList runs the query here, inside the Try, not when Count and CopyToDataTable
+                    ' read it below.
+                    AppliedData = (From row In MasterData Where
                             (If(applied.AssetModelID Is Nothing, True, applied.AssetModelID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = applied.AssetModelID)) AndAlso
                             (If(applied.AssetTypeID Is Nothing, True, applied.AssetTypeID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETTYPEID) = applied.AssetTypeID)) AndAlso
                             (If(applied.ConsignmentClientID Is Nothing, True, applied.ConsignmentClientID.HasValue AndAlso row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = applied.ConsignmentClientID)) AndAlso
                             (If(applied.ProcessedByUID Is Nothing, True, applied.ProcessedByUID.HasValue AndAlso row.Field(Of Integer?)(Fields.PROCESSEDBYUID) = applied.ProcessedByUID)) AndAlso
                             (If(applied.ServiceContractID Is Nothing, True, applied.ServiceContractID.HasValue AndAlso row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = applied.ServiceContractID)) AndAlso
                             (If(applied.UserRoleID Is Nothing, True, applied.UserRoleID.HasValue AndAlso row.Field(Of Integer?)(Fields.USERROLEID) = applied.UserRoleID))
-                            Select row
+                            Select row).ToList()
                 Catch ex As Exception
                     ' Wraps the error with the cache name so the caller can tell which filter
                     ' failed.

@@ -109,10 +109,10 @@ Namespace Silos.SalesOrderLine_OperativeSummaryTotalList
                     ' A filter of Nothing keeps every row. With a filter set, a row whose column
                     ' is null compares to Nothing, which Where treats as False, so that row is
                     ' dropped.
-                    rows = From row In MasterData.AsEnumerable
+                    rows = (From row In MasterData.AsEnumerable
                            Where (Not filteredItem.ProcessedByUID.HasValue OrElse (filteredItem.ProcessedByUID.HasValue AndAlso row.Field(Of Integer?)(Fields.PROCESSEDBYUID) = filteredItem.ProcessedByUID)) _
                            AndAlso (Not filteredItem.UserRoleID.HasValue OrElse (filteredItem.UserRoleID.HasValue AndAlso row.Field(Of Integer?)(Fields.USERROLEID) = filteredItem.UserRoleID))
-                           Select row
+                           Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for SalesOrderLine_OperativeSummaryTotalList", ex)
                 End Try

@@ -133,12 +133,12 @@ Public Class CacheItem : Inherits GALROREN.Common.DAL.Framework.CacheItem
                         (.ServiceContractID.HasValue = False OrElse (row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = .ServiceContractID)) AndAlso
                         (.ServiceTypeID.HasValue = False OrElse (row.Field(Of Integer?)(Fields.SERVICETYPEID) = .ServiceTypeID))
                         Select row
-                        )
+                        ).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for SalesOrderLine_ProcessingCheckInPhotoList", ex)
                 End Try
 
-                ' The query runs here when counted, not where it was built. CopyToDataTable throws
+                ' The query has already run where it was built, inside the Try. CopyToDataTable throws
                 ' on an empty sequence, so an empty result gets Clone instead: same columns, no
                 ' rows.
                 If FilteredData IsNot Nothing AndAlso FilteredData.Count > 0 Then

@@ -327,12 +327,12 @@ Public Class CacheItem
             Try
                 ' A filter of Nothing admits every row. With a filter set, a row whose column is
                 ' DBNull compares to Nothing and is excluded.
-                linqResult = From row In MasterData
+                linqResult = (From row In MasterData
                              Where (If(newItem.AssetModelID Is Nothing, True, newItem.AssetModelID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = newItem.AssetModelID)) _
                              AndAlso (If(newItem.AssetTypeID Is Nothing, True, newItem.AssetTypeID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETTYPEID) = newItem.AssetTypeID)) _
                              AndAlso (If(newItem.ServiceContractID Is Nothing, True, newItem.ServiceContractID.HasValue AndAlso row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = newItem.ServiceContractID)) _
                              AndAlso (If(newItem.ServiceTypeID Is Nothing, True, newItem.ServiceTypeID.HasValue AndAlso row.Field(Of Integer?)(Fields.SERVICETYPEID) = newItem.ServiceTypeID))
-                             Select row
+                             Select row).ToList()
 
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for SalesOrderLine_ProcessingCheckedInList", ex)

@@ -127,7 +127,7 @@ Partial Public Class CacheItem
 														If(result.ServiceTypeID Is Nothing,
 														True, row.Field(Of Integer?)(Fields.SERVICETYPEID) = result.ServiceTypeID)
 												)
-												Select row)
+												Select row).ToList()
 				Catch ex As Exception
 					Throw New Exception($"Linq filtering exception for SalesOrderLine_ProcessingDestructionList", ex)
 				End Try

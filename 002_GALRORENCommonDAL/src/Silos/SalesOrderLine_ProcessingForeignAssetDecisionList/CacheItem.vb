@@ -99,7 +99,7 @@ End Property
 						If(result.AssetTypeID Is Nothing, True, row.Field(Of Nullable(Of Integer))(Fields.ASSETTYPEID) = result.AssetTypeID) AndAlso
 						If(result.ServiceContractID Is Nothing, True, row.Field(Of Nullable(Of Integer))(Fields.SERVICECONTRACTID) = result.ServiceContractID) AndAlso
 						If(result.ServiceTypeID Is Nothing, True, row.Field(Of Nullable(Of Integer))(Fields.SERVICETYPEID) = result.ServiceTypeID)
-				).Select(Function(row) row)
+				).Select(Function(row) row).ToList()
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for SalesOrderLine_ProcessingForeignAssetDecisionList", ex)
 			End Try

@@ -91,8 +91,8 @@ Namespace Silos.SalesOrderLine_ProcessingList
 
                 Dim filteredTable As IEnumerable(Of DataRow)
                 Try
-                    ' The query is deferred. Rows are read and the Field casts run when Count and
-                    ' CopyToDataTable enumerate it below, outside this Try.
+                    ' ToList runs the query here. Rows are read and the Field casts run inside this
+                    ' Try, not when Count and CopyToDataTable read it below.
                     filteredTable = MasterData.AsEnumerable.Where(
                                         Function(row)
                                             ' An unset filter matches every row. A set filter
@@ -101,12 +101,12 @@ Namespace Silos.SalesOrderLine_ProcessingList
                                                    (cachePool.AssetTypeID Is Nothing OrElse (row.Field(Of Integer?)(Fields.ASSETTYPEID) = cachePool.AssetTypeID)) AndAlso
                                                    (cachePool.ServiceContractID Is Nothing OrElse (row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = cachePool.ServiceContractID)) AndAlso
                                                    (cachePool.ServiceTypeID Is Nothing OrElse (row.Field(Of Integer?)(Fields.SERVICETYPEID) = cachePool.ServiceTypeID))
-                                        End Function).Select(Function(row) row)
+                                        End Function).Select(Function(row) row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for SalesOrderLine_ProcessingList", ex)
                 End Try
 
-                ' Count and CopyToDataTable each enumerate the query, so the filter runs twice.
+                ' Count and CopyToDataTable read the list, so the filter runs once, in the Try.
                 ' CopyToDataTable throws on an empty sequence, which is why an empty result takes
                 ' the Clone branch.
                 If filteredTable IsNot Nothing AndAlso filteredTable.Count > 0 Then

@@ -75,7 +75,7 @@ Public Class CacheItem
                 ' Nothing and fails when an ID is given.
                 filteredRows = (From row In Me.MasterData
                                 Where (resultItem.SalesOrderLineID Is Nothing OrElse (resultItem.SalesOrderLineID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.SALESORDERLINEID) = resultItem.SalesOrderLineID))
-                                Select row)
+                                Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for SalesOrderLine_ProcessingSearch", ex)
             End Try

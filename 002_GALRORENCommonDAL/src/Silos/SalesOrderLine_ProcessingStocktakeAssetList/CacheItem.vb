@@ -92,15 +92,15 @@ Public Class CacheItem
 			Dim enumResult As IEnumerable(Of DataRow)
 			Try
 
-				' The query is deferred and only runs at the Count and CopyToDataTable calls
-				' below. The Try therefore only covers building the query, not a missing column or
-				' a bad cast during the read.
-				enumResult = From row In MasterData
+				' ToList runs the query here, before the Count and CopyToDataTable calls below.
+				' The Try therefore covers a missing column or a bad cast during the read, not
+				' only building the query.
+				enumResult = (From row In MasterData
 							Where If (result.AssetModelID Is Nothing, True, If (result.AssetModelID Is Nothing, False, row.Field(Of Integer?)(Fields.ASSETMODELID) = result.AssetModelID)) AndAlso
 								If (result.AssetTypeID Is Nothing, True, If (result.AssetTypeID Is Nothing, False, row.Field(Of Integer?)(Fields.ASSETTYPEID) = result.AssetTypeID)) AndAlso
 								If (result.ServiceContractID Is Nothing, True, If (result.ServiceContractID Is Nothing, False, row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = result.ServiceContractID)) AndAlso
 								If (result.ServiceTypeID Is Nothing, True, If (result.ServiceTypeID Is Nothing, False, row.Field(Of Integer?)(Fields.SERVICETYPEID) = result.ServiceTypeID))
-							Select row
+							Select row).ToList()
 
 			Catch Ex As Exception
 				Throw New Exception("Linq filtering exception for SalesOrderLine_ProcessingStocktakeAssetList", Ex)

@@ -90,13 +90,13 @@ Public Class CacheItem
 
             Dim LinqResults As IEnumerable(Of DataRow)
             Try
-                ' The query runs lazily, so a missing column or a type mismatch is raised when it
-                ' is enumerated at the Count below, outside this Try. A row whose id is DBNull
+                ' ToList runs the query here, so a missing column or a type mismatch is raised
+                ' inside this Try, not at the Count below. A row whose id is DBNull
                 ' compares as Nothing and is dropped when a filter is set.
-                LinqResults = From row In MasterData
+                LinqResults = (From row In MasterData
                               Where (NewCacheItem.AssetModelID Is Nothing OrElse row.Field(Of System.Nullable(Of Int32))(Fields.AssetModelID) = NewCacheItem.AssetModelID) _
                                    AndAlso (NewCacheItem.AssetTypeID Is Nothing OrElse row.Field(Of System.Nullable(Of Int32))(Fields.AssetTypeID) = NewCacheItem.AssetTypeID)
-                              Select row
+                              Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for SalesOrderLine_ProcessingSummaryList", ex)
             End Try

@@ -68,11 +68,11 @@ Public Class CacheItem
 
             Dim LinqResults As IEnumerable(Of DataRow)
             Try
-                ' Deferred query: column or type errors surface at the Count below, not inside
-                ' this Try. Rows with a DBNull client id are dropped whenever a client is given.
-                LinqResults = From row In MasterData
+                ' ToList runs the query here: column or type errors surface inside this Try, not
+                ' at the Count below. Rows with a DBNull client id are dropped whenever a client is given.
+                LinqResults = (From row In MasterData
                               Where (NewCacheItem.ConsignmentClientID Is Nothing OrElse row.Field(Of System.Nullable(Of Int32))(Fields.ConsignmentClientID) = NewCacheItem.ConsignmentClientID)
-                              Select row
+                              Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for SalesOrderLine_QuarantineList", ex)
             End Try

@@ -158,8 +158,8 @@ Namespace Silos.SalesOrderLine_RepatAssetDecisionReviewList
             If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
                 Dim rows As IEnumerable(Of DataRow)
                 Try
-                    ' The query is deferred. Rows are evaluated when rows.Count is read below and
-                    ' again in CopyToDataTable, not inside this Try block.
+                    ' ToList runs the query here. Rows are evaluated inside this Try block, not when
+                    ' rows.Count and CopyToDataTable read it below.
                     rows = (From row In Me.MasterData
                                Where (AssetModelID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETMODELID) = AssetModelID) AndAlso
                                (AssetSerialNo Is Nothing OrElse If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper = AssetSerialNo.ToUpper) AndAlso
@@ -170,7 +170,7 @@ Namespace Silos.SalesOrderLine_RepatAssetDecisionReviewList
                                (IsCompositeLastRepatAssetDecision = False OrElse row.Field(Of Boolean)(Fields.ISCOMPOSITELASTREPATASSETDECISION) = IsCompositeLastRepatAssetDecision) AndAlso
                                (LocationID Is Nothing OrElse row.Field(Of Integer?)(Fields.LOCATIONID) = LocationID) AndAlso
                                (OwnerClientID Is Nothing OrElse row.Field(Of Integer?)(Fields.OWNERCLIENTID) = OwnerClientID)
-                               Select row)
+                               Select row).ToList()
                 Catch ex As Exception
                     ' Wraps the failure with the list name, keeping the original as the inner
                     ' exception.

@@ -64,7 +64,7 @@ Public Class CacheItem
             Try
                 ' No requested owner keeps every row. When an owner is requested, rows whose owner
                 ' column is null compare as Nothing and are dropped.
-                rows = From row As DataRow In Me.MasterData Where (ReturnValue.CompositeOwnerClientID Is Nothing OrElse (Not ReturnValue.CompositeOwnerClientID Is Nothing AndAlso row.Field(Of Integer?)(Fields.COMPOSITEOWNERCLIENTID) = ReturnValue.CompositeOwnerClientID)) Select row
+                rows = (From row As DataRow In Me.MasterData Where (ReturnValue.CompositeOwnerClientID Is Nothing OrElse (Not ReturnValue.CompositeOwnerClientID Is Nothing AndAlso row.Field(Of Integer?)(Fields.COMPOSITEOWNERCLIENTID) = ReturnValue.CompositeOwnerClientID)) Select row).ToList()
             Catch ex As Exception
                 Throw New Exception($"Linq filtering exception for SalesOrderLine_RepatAssetDispatchDestructionList", ex)
             End Try

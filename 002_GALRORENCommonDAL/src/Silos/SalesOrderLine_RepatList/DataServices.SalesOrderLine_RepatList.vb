@@ -142,8 +142,8 @@ Namespace Silos.SalesOrderLine_RepatList
             If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
                 Dim rows As IEnumerable(Of DataRow)
                 Try
-                    ' The query runs lazily, so rows are only read when rows.Count or
-                    ' CopyToDataTable enumerates it below. The serial number match ignores case
+                    ' ToList runs the query here, so rows are read inside the Try, not when
+                    ' rows.Count or CopyToDataTable reads it below. The serial number match ignores case
                     ' through ToUpper, and a null serial in a row is read as "". For the integer
                     ' columns, a set filter never matches a row whose column is null, because the
                     ' nullable comparison gives Nothing rather than True.
@@ -157,7 +157,7 @@ Namespace Silos.SalesOrderLine_RepatList
                             AndAlso (If(ci.ConsignmentClientID Is Nothing, True, ci.ConsignmentClientID Is Nothing = False AndAlso row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = ci.ConsignmentClientID)) _
                             AndAlso (If(ci.ModelGroupID Is Nothing, True, ci.ModelGroupID Is Nothing = False AndAlso row.Field(Of Integer?)(Fields.MODELGROUPID) = ci.ModelGroupID)) _
                             AndAlso (If(ci.ReturnReasonID Is Nothing, True, ci.ReturnReasonID Is Nothing = False AndAlso row.Field(Of Integer?)(Fields.RETURNREASONID) = ci.ReturnReasonID))
-                            Select row)
+                            Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for SalesOrderLine_RepatList", ex)
                 End Try

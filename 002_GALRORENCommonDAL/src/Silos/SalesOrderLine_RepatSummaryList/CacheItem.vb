@@ -75,11 +75,11 @@ Public Class CacheItem
                 ' An owner of Nothing keeps every owner; a False flag keeps every row, and True
                 ' keeps only rows whose column is True. Example: owner 42, False, True keeps owner
                 ' 42's rows that have an active recipient.
-                rows = From row In MasterData.AsEnumerable
+                rows = (From row In MasterData.AsEnumerable
                        Where (If(filteredCI.CompositeOwnerClientID Is Nothing, True, If(filteredCI.CompositeOwnerClientID Is Nothing, False, row.Field(Of Integer?)(Fields.COMPOSITEOWNERCLIENTID) = filteredCI.CompositeOwnerClientID))) _
                          AndAlso If(Not filteredCI.HasSuggestedOwnerEmailNotSent = Nothing, If(Not filteredCI.HasSuggestedOwnerEmailNotSent = Nothing, row.Field(Of Boolean)(Fields.HASSUGGESTEDOWNEREMAILNOTSENT) = filteredCI.HasSuggestedOwnerEmailNotSent, False), True) _
                              AndAlso If(Not filteredCI.HasActiveRepatAssetSuggestedOwnerRecipient = Nothing, If(Not filteredCI.HasActiveRepatAssetSuggestedOwnerRecipient = Nothing, row.Field(Of Boolean)(Fields.HASACTIVEREPATASSETSUGGESTEDOWNERRECIPIENT) = filteredCI.HasActiveRepatAssetSuggestedOwnerRecipient, False), True)
-                       Select row
+                       Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for SalesOrderLine_RepatSummaryList", ex)
             End Try

@@ -68,7 +68,7 @@ Namespace Silos.SalesOrderLine_RepatriationTransferList
           ' handling-unit names compare case-insensitively through ToUpper, and a null column
           ' counts as "". For example, filter "ab12" matches "AB12", and a null serial matches
           ' only a filter of "".
-          query = From row In MasterData
+          query = (From row In MasterData
                   Where (result.AssetModelID Is Nothing OrElse (result.AssetModelID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.ASSETMODELID) = result.AssetModelID)) _
                   AndAlso (result.AssetSerialNo Is Nothing OrElse (result.AssetSerialNo IsNot Nothing AndAlso If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper = result.AssetSerialNo.ToUpper)) _
                   AndAlso (result.CurrentSalesOrderID Is Nothing OrElse (result.CurrentSalesOrderID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CURRENTSALESORDERID) = result.CurrentSalesOrderID)) _
@@ -77,12 +77,12 @@ Namespace Silos.SalesOrderLine_RepatriationTransferList
                   AndAlso (result.ManufacturerID Is Nothing OrElse (result.ManufacturerID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.MANUFACTURERID) = result.ManufacturerID)) _
                   AndAlso (result.HandlingUnitStockLocationName Is Nothing OrElse (result.HandlingUnitStockLocationName IsNot Nothing AndAlso If(row.Field(Of String)(Fields.HANDLINGUNITSTOCKLOCATIONNAME), "").ToUpper = result.HandlingUnitStockLocationName.ToUpper)) _
                   AndAlso (result.CriticalFailureCategoryID Is Nothing OrElse (result.CriticalFailureCategoryID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CRITICALFAILURECATEGORYID) = result.CriticalFailureCategoryID)) _
-                  Select row
+                  Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for SalesOrderLine_RepatriationTransferList", ex)
         End Try
 
-        ' The query is deferred, so Count runs the filter once and CopyToDataTable runs it again.
+        ' The filter has already run inside the Try, so Count and CopyToDataTable read the list.
         If query IsNot Nothing AndAlso query.Count > 0 Then
           result.MasterData = query.CopyToDataTable
         Else

@@ -107,7 +107,7 @@ Public Class CacheItem
            (If(item.ServiceContractID IsNot Nothing, item.ServiceContractID = row.Field(Of Integer?)(Fields.SERVICECONTRACTID), True)) AndAlso
            (If(item.ServiceTypeID IsNot Nothing, item.ServiceTypeID = row.Field(Of Integer?)(Fields.SERVICETYPEID), True))
         End Function).
-      Select(Function(row) row)
+      Select(Function(row) row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for SalesOrderLine_ReportList", ex)
       End Try

@@ -136,7 +136,7 @@ Public Class CacheItem
                                         (Not IsNotPendingTransfer OrElse (IsNotPendingTransfer = row.Field(Of Boolean)(Fields.ISNOTPENDINGTRANSFER))) AndAlso
                                         (ManufacturerID Is Nothing OrElse ManufacturerID = row.Field(Of Integer?)(Fields.MANUFACTURERID)) AndAlso
                                         (CriticalFailureCategoryID Is Nothing OrElse CriticalFailureCategoryID = row.Field(Of Integer?)(Fields.CRITICALFAILURECATEGORYID))
-                                        Select row)
+                                        Select row).ToList()
 
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for SalesOrderLine_ServiceContractTransferList", ex)

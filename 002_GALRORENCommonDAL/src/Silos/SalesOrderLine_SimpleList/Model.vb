@@ -77,13 +77,13 @@ Public Class CacheItem
 			Dim rows As IEnumerable(Of DataRow)
 
 			Try
-				' Rows with a null CLIENTID pass the security filter. Evaluation is deferred until
-				' rows.Count and CopyToDataTable below.
+				' Rows with a null CLIENTID pass the security filter. ToList evaluates it here,
+				' inside the Try, before rows.Count and CopyToDataTable below.
 				rows = (From row As DataRow In Me.MasterData
 						Where If(WebUID.HasValue AndAlso row.Field(Of Integer?)(Fields.CLIENTID).HasValue, clientIDs.Contains(row.Field(Of Integer?)(Fields.CLIENTID)), True) AndAlso
 								If(_cacheItem.AssetID.HasValue, row.Field(Of Integer?)(Fields.ASSETID) = _cacheItem.AssetID, True) AndAlso
 								If(_cacheItem.SalesOrderLineID.HasValue, row.Field(Of Integer?)(Fields.SALESORDERLINEID) = _cacheItem.SalesOrderLineID, True)
-						Select row)
+						Select row).ToList()
 
 			Catch ex As Exception
 				Throw New Exception("Linq filtering exception for SalesOrderLine_SimpleList", ex)

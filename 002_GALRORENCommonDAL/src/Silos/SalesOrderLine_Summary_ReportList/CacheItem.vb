@@ -119,12 +119,12 @@ Namespace Silos.SalesOrderLine_Summary_ReportList
                         FilteredView = (From row In Me.MasterData
                          Where (.AssetModelID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETMODELID) = .AssetModelID) _
                          AndAlso (.AssetTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.ASSETTYPEID) = .AssetTypeID)
-                              Select row)
+                              Select row).ToList()
                     Catch ex As Exception
                         Throw New Exception("Linq filtering exception for SalesOrderLine_Summary_ReportList", ex)
                     End Try
                     ' CopyToDataTable throws on an empty sequence, so no matches takes the Clone
-                    ' path instead. Count and CopyToDataTable each run the query over MasterData.
+                    ' path instead. Count and CopyToDataTable read the list built inside the Try.
                     If FilteredView IsNot Nothing AndAlso FilteredView.Count > 0 Then
                         .MasterData = FilteredView.CopyToDataTable()
                     Else

@@ -276,12 +276,12 @@ Namespace Silos.SalesOrderLine_UndoDispatchApprovalList
             If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
                 Dim objDV As IEnumerable(Of DataRow)
                 Try
-                    ' The query is deferred, so rows are only tested when Count and
-                    ' CopyToDataTable enumerate it below. Each filter is skipped when its value is
+                    ' ToList runs the query here, so rows are tested inside the Try, not when
+                    ' Count and CopyToDataTable read it below. Each filter is skipped when its value is
                     ' Nothing, or False for the storage flags, and all set filters must match
                     ' together. When an integer filter is set, a row whose column is null compares
                     ' to Nothing and is left out.
-                    objDV = From row In Me.MasterData
+                    objDV = (From row In Me.MasterData
                             Where _
                                 (objLinqItem.AssetModelID Is Nothing OrElse (objLinqItem.AssetModelID IsNot Nothing AndAlso row.Field(Of Nullable(Of Integer))(Fields.ASSETMODELID) = objLinqItem.AssetModelID)) AndAlso
                                 (objLinqItem.AssetSerialNo Is Nothing OrElse (objLinqItem.AssetSerialNo IsNot Nothing AndAlso If(row.Field(Of String)(Fields.ASSETSERIALNO), "").ToUpper = objLinqItem.AssetSerialNo.ToUpper)) AndAlso
@@ -297,7 +297,7 @@ Namespace Silos.SalesOrderLine_UndoDispatchApprovalList
                                 (objLinqItem.CriticalFailureCategoryID Is Nothing OrElse (objLinqItem.CriticalFailureCategoryID IsNot Nothing AndAlso row.Field(Of Nullable(Of Integer))(Fields.CRITICALFAILURECATEGORYID) = objLinqItem.CriticalFailureCategoryID)) AndAlso
                                 (objLinqItem.ConsignmentClientID Is Nothing OrElse (objLinqItem.ConsignmentClientID IsNot Nothing AndAlso row.Field(Of Nullable(Of Integer))(Fields.CONSIGNMENTCLIENTID) = objLinqItem.ConsignmentClientID)) AndAlso
                                 (objLinqItem.StockLocationName Is Nothing OrElse (objLinqItem.StockLocationName IsNot Nothing AndAlso If(row.Field(Of String)(Fields.STOCKLOCATIONNAME), "").ToUpper = objLinqItem.StockLocationName.ToUpper))
-                            Select row
+                            Select row).ToList()
 
 
                 Catch ex As Exception

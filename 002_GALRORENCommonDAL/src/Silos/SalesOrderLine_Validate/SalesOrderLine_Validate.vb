@@ -242,7 +242,7 @@ Namespace Silos.SalesOrderLine_Validate
                     ' With False every row passes. With True only rows whose ISUSERVISIBLE is true
                     ' pass. The column must exist and be non-null, because Field(Of Boolean)
                     ' cannot return a null.
-                    DTable = From row In MasterData Where (Not cslCacheItem.IsUserVisible OrElse (cslCacheItem.IsUserVisible AndAlso row.Field(Of Boolean)(Fields.ISUSERVISIBLE))) Select row
+                    DTable = (From row In MasterData Where (Not cslCacheItem.IsUserVisible OrElse (cslCacheItem.IsUserVisible AndAlso row.Field(Of Boolean)(Fields.ISUSERVISIBLE))) Select row).ToList()
                 Catch e As Exception
                     ' Rethrow an informative error
                     Throw New Exception("Linq filtering exception for SalesOrderLine_Validate", e)

@@ -102,7 +102,7 @@ Public Class CacheItem
 
 
                                                                      End Function _
-                                                              ).Select(Function(row) row)
+                                                              ).Select(Function(row) row).ToList()
 
             Catch ex As Exception
 

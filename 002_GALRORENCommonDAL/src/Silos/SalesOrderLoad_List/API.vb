@@ -278,11 +278,11 @@ Namespace Silos.SalesOrderLoad_List
         Try
           ' A null filter keeps every row. With a filter set, a row whose column is DBNull gives a
           ' null comparison, and Where treats that as False, so the row is excluded.
-          results = From row In MasterData
+          results = (From row In MasterData
                           Where (returnCacheItem.HaulierID Is Nothing OrElse row.Field(Of Integer?)(Fields.HAULIERID) = returnCacheItem.HaulierID) AndAlso
                       (returnCacheItem.HaulierTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.HAULIERTYPEID) = returnCacheItem.HaulierTypeID) AndAlso
                               (returnCacheItem.LoadTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.LOADTYPEID) = returnCacheItem.LoadTypeID)
-                    Select row
+                    Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for SalesOrderLoad_List", ex)
         End Try

@@ -78,14 +78,14 @@ Namespace Silos.SalesOrderLoad_Search
 
           ' IsActive False keeps all rows, and True keeps rows whose ISACTIVE is set. A Nothing
           ' SalesOrderLoadID keeps all rows, and otherwise only the matching ID is kept.
-          query = From row In MasterData
+          query = (From row In MasterData
                   Where (Not _CacheItem.IsActive OrElse (_CacheItem.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE))) _
                   AndAlso (If(_CacheItem.SalesOrderLoadID Is Nothing,
                     True,
                     If(_CacheItem.SalesOrderLoadID Is Nothing,
                     False,
                     row.Field(Of Integer?)(Fields.SALESORDERLOADID) = _CacheItem.SalesOrderLoadID)))
-                  Select row
+                  Select row).ToList()
 
         Catch ex As Exception
 

@@ -89,9 +89,9 @@ Namespace Silos.SalesOrderTransferLine_List
         Try
           ' A row passes when no asset type is requested or its ASSETTYPEID equals the requested
           ' one. Rows with a null ASSETTYPEID are dropped whenever a filter is set.
-          rows = From row As DataRow In Me.MasterData
+          rows = (From row As DataRow In Me.MasterData
                  Where Not newCacheItem.AssetTypeID.HasValue OrElse (newCacheItem.AssetTypeID.HasValue AndAlso row.Field(Of Integer?)(Fields.ASSETTYPEID) = newCacheItem.AssetTypeID)
-                 Select row
+                 Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for SalesOrderTransferLine_List", ex)
         End Try

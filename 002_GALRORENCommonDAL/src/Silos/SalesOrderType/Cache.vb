@@ -208,10 +208,10 @@ Namespace Silos.SalesOrderType
                     ' A null SalesOrderTypeID keeps every type, and IsUserOption False applies no
                     ' flag filter, so rows flagged True are kept too. Only True restricts rows to
                     ' ISUSEROPTION set.
-                    rows = From row In Me.MasterData.AsEnumerable()
+                    rows = (From row In Me.MasterData.AsEnumerable()
                            Where (Not result.SalesOrderTypeID.HasValue OrElse (result.SalesOrderTypeID.HasValue AndAlso row.Field(Of Integer?)(Fields.SALESORDERTYPEID) = result.SalesOrderTypeID)) AndAlso
                                  (Not result.IsUserOption OrElse (result.IsUserOption AndAlso row.Field(Of Boolean)(Fields.ISUSEROPTION)))
-                           Select row
+                           Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for SalesOrderType", ex)
                 End Try

@@ -101,7 +101,7 @@ Namespace Silos.SalesOrder_List
             If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
                 Dim filteredRows As IEnumerable(Of DataRow)
                 Try
-                    filteredRows = From row In Me.MasterData
+                    filteredRows = (From row In Me.MasterData
                                    Where (If(CacheItemInstance.ConsignmentClientID Is Nothing, True, row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = CacheItemInstance.ConsignmentClientID)) _
                                    AndAlso (If(CacheItemInstance.OriginatorClientID Is Nothing, True, row.Field(Of Integer?)(Fields.ORIGINATORCLIENTID) = CacheItemInstance.OriginatorClientID)) _
                                    AndAlso (If(CacheItemInstance.LocationID Is Nothing, True, row.Field(Of Integer?)(Fields.LOCATIONID) = CacheItemInstance.LocationID)) _
@@ -110,7 +110,7 @@ Namespace Silos.SalesOrder_List
                                    AndAlso (If(CacheItemInstance.SalesOrderLoadID Is Nothing, True, row.Field(Of Integer?)(Fields.SALESORDERLOADID) = CacheItemInstance.SalesOrderLoadID)) _
                                    AndAlso (If(CacheItemInstance.ClientInvoiceGroupID Is Nothing, True, row.Field(Of Integer?)(Fields.CLIENTINVOICEGROUPID) = CacheItemInstance.ClientInvoiceGroupID)) _
                                    AndAlso (If(CacheItemInstance.ClientInvoiceGroupTypeID Is Nothing, True, row.Field(Of Integer?)(Fields.CLIENTINVOICEGROUPTYPEID) = CacheItemInstance.ClientInvoiceGroupTypeID))
-                                   Select row
+                                   Select row).ToList()
                 Catch Ex As Exception
                     Throw New Exception("Linq filtering exception for SalesOrder_List", Ex)
                 End Try

@@ -88,7 +88,7 @@ Namespace Silos.ServiceContractAssignment_List
                 Try
                     ' A filter left as Nothing matches every row. For a set filter, a DBNull
                     ' column compares as Nothing, so the row is dropped.
-                    DR = From row As DataRow In Me.MasterData
+                    DR = (From row As DataRow In Me.MasterData
                          Where (
                          Not CacheItem.ServiceContractID.HasValue OrElse
                          (CacheItem.ServiceContractID.HasValue AndAlso (row.Field(Of Integer?)(Fields.SERVICECONTRACTID) = CacheItem.ServiceContractID))
@@ -105,12 +105,12 @@ Namespace Silos.ServiceContractAssignment_List
                          Not CacheItem.AssetModelID.HasValue OrElse
                          (CacheItem.AssetModelID.HasValue AndAlso (row.Field(Of Integer?)(Fields.ASSETMODELID) = CacheItem.AssetModelID))
                          )
-                         Select row
+                         Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for ServiceContractAssignment_List", ex)
                 End Try
 
-                ' The query runs here, when counted, and runs again when copied.
+                ' The query has already run inside the Try; here the list is counted and copied.
                 If (DR IsNot Nothing) AndAlso (DR.Count > 0) Then
                     CacheItem.MasterData = DR.CopyToDataTable
                 Else

@@ -99,15 +99,15 @@ Namespace Silos.ServiceContractItem_List
 							   )
 
 
-						   End Function).Select(Function(row) row)
+						   End Function).Select(Function(row) row).ToList()
 				Catch ex As Exception
 					Throw New Exception("Linq filtering exception for ServiceContractItem_List", ex)
 				End Try
 
 
 				' CopyToDataTable throws on an empty sequence, so an empty result becomes a Clone
-				' with the same columns and no rows. Count runs the filter once, and
-				' CopyToDataTable runs it again.
+				' with the same columns and no rows. Count and CopyToDataTable read the
+				' list; the filter ran once, inside the Try.
 				If LinqResults IsNot Nothing AndAlso LinqResults.Count > 0 Then
 					' Copy filtered data to ClickedCacheItem Data object
 					clickedCacheItem.MasterData = LinqResults.CopyToDataTable

@@ -70,9 +70,9 @@ Public Class CacheItem
       Try
         ' A row with a null ASSETTYPEID never matches a given value, because the nullable
         ' comparison yields Nothing and Where treats that as false.
-        LinqResults = From row In Me.MasterData
+        LinqResults = (From row In Me.MasterData
                       Where (Not AssetTypeID.HasValue OrElse row.Field(Of System.Nullable(Of Integer))(Fields.ASSETTYPEID) = AssetTypeID)
-                      Select row
+                      Select row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for ServiceContract_BySalesOrderID", ex)
       End Try

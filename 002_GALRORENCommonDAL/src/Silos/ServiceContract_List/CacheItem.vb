@@ -112,10 +112,10 @@ Public Class CacheItem
 			If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
 				Dim linqResult As IEnumerable(Of DataRow)
 				Try
-					' A Nothing or False criterion matches every row. The query runs lazily, so
-					' errors reading row fields surface at Count and CopyToDataTable below,
-					' outside this Try.
-					linqResult = From row In Me.MasterData Where (response.AssetTypeID Is Nothing OrElse (row.Field(Of System.Int32?)(Fields.ASSETTYPEID) = response.AssetTypeID)) AndAlso (response.ClientID Is Nothing OrElse (row.Field(Of System.Int32?)(Fields.CLIENTID) = response.ClientID)) AndAlso (response.IsActive = False OrElse response.IsActive = row.Field(Of System.Boolean)(Fields.ISACTIVE)) AndAlso (response.ServiceTypeID Is Nothing OrElse (row.Field(Of System.Int32?)(Fields.SERVICETYPEID) = response.ServiceTypeID)) AndAlso (response.IsDefault = False OrElse response.IsDefault = row.Field(Of System.Boolean)(Fields.ISDEFAULT))
+					' A Nothing or False criterion matches every row. ToList runs the query here, so
+					' errors reading row fields surface inside this Try, not at Count and
+					' CopyToDataTable below.
+					linqResult = (From row In Me.MasterData Where (response.AssetTypeID Is Nothing OrElse (row.Field(Of System.Int32?)(Fields.ASSETTYPEID) = response.AssetTypeID)) AndAlso (response.ClientID Is Nothing OrElse (row.Field(Of System.Int32?)(Fields.CLIENTID) = response.ClientID)) AndAlso (response.IsActive = False OrElse response.IsActive = row.Field(Of System.Boolean)(Fields.ISACTIVE)) AndAlso (response.ServiceTypeID Is Nothing OrElse (row.Field(Of System.Int32?)(Fields.SERVICETYPEID) = response.ServiceTypeID)) AndAlso (response.IsDefault = False OrElse response.IsDefault = row.Field(Of System.Boolean)(Fields.ISDEFAULT))).ToList()
 				Catch Excep As Exception
 					Throw New Exception("Linq filtering exception for ServiceContract_List", Excep)
 				End Try

@@ -179,7 +179,7 @@ Namespace Silos.ServiceContract_SimpleList
                                        )
                                End Function
                                ) _
-                               .Select(Function(row) row)
+                               .Select(Function(row) row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for ServiceContract_SimpleList", ex)
                 End Try

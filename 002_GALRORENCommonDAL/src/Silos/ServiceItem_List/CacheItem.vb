@@ -85,7 +85,7 @@ Namespace Silos.ServiceItem_List
 					              Where (result.ServiceItemTypeID Is Nothing OrElse row.Field(Of Integer?)(Fields.SERVICEITEMTYPEID) = result.ServiceItemTypeID) AndAlso
 					                (Not result.IsActive OrElse
 					                 (result.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE) = True))
-					              Select row)
+					              Select row).ToList()
 				Catch ex As Exception
 					Throw New Exception("Linq filtering exception for ServiceItem_List", ex)
 				End Try

@@ -70,11 +70,11 @@ Namespace Silos.ServiceType
         Try
           ' Inside this query ServiceTypeID is the method argument, not the property. Rows whose
           ' column is null never match a non-null filter, because the nullable comparison yields
-          ' Nothing. The query is deferred: it runs at Count and CopyToDataTable below, so errors
-          ' raised while reading rows surface there, outside this Try.
-          _results = From row In MasterData
+          ' Nothing. ToList runs the query here, not at Count and CopyToDataTable below, so errors
+          ' raised while reading rows surface inside this Try.
+          _results = (From row In MasterData
                      Where (ServiceTypeID Is Nothing OrElse (Not ServiceTypeID Is Nothing AndAlso row.Field(Of Integer?)(Fields.SERVICETYPEID) = ServiceTypeID))
-                     Select row
+                     Select row).ToList()
 
         Catch ex As Exception
           Throw New Exception($"Linq filtering exception for ServiceType", ex)

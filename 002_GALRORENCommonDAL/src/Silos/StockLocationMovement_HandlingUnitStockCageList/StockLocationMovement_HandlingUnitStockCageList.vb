@@ -236,7 +236,7 @@ Public Class CacheItem : Inherits GALROREN.Common.DAL.Framework.CacheItem
         grpd = (From row In MasterData.AsEnumerable()
                 Where If(lzr.ItemStockLocationID Is Nothing, True, If(lzr.ItemStockLocationID Is Nothing, False, row.Field(Of Integer?)(Fields.ITEMSTOCKLOCATIONID) = lzr.ItemStockLocationID))
                 Select row
-                )
+                ).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for StockLocationMovement_HandlingUnitStockCageList", ex)
       End Try

@@ -391,7 +391,7 @@ Namespace Silos.StockLocationMovement_List
                     ' matches a row holding "A-01". A null text column is compared as an empty
                     ' string. Integer filters use nullable equality, so a row whose column is null
                     ' never matches a set filter.
-                    _dr = From row In MasterData
+                    _dr = (From row In MasterData
                           Where
                           (_cacheItem.FromHandlingUnitStockLocationName Is Nothing OrElse (_cacheItem.FromHandlingUnitStockLocationName IsNot Nothing AndAlso If(row.Field(Of String)(Fields.FROMHANDLINGUNITSTOCKLOCATIONNAME), "").ToUpper = _cacheItem.FromHandlingUnitStockLocationName.ToUpper)) AndAlso
                               (_cacheItem.ToHandlingUnitStockLocationName Is Nothing OrElse (_cacheItem.ToHandlingUnitStockLocationName IsNot Nothing AndAlso If(row.Field(Of String)(Fields.TOHANDLINGUNITSTOCKLOCATIONNAME), "").ToUpper = _cacheItem.ToHandlingUnitStockLocationName.ToUpper)) AndAlso
@@ -409,15 +409,15 @@ Namespace Silos.StockLocationMovement_List
                               (_cacheItem.StockCageOwnerClientID Is Nothing OrElse (_cacheItem.StockCageOwnerClientID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.STOCKCAGEOWNERCLIENTID) = _cacheItem.StockCageOwnerClientID)) AndAlso
                               (_cacheItem.ToLocationID Is Nothing OrElse (_cacheItem.ToLocationID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.TOLOCATIONID) = _cacheItem.ToLocationID)) AndAlso
                               (_cacheItem.ToStockLocationStockLocationID Is Nothing OrElse (_cacheItem.ToStockLocationStockLocationID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.TOSTOCKLOCATIONSTOCKLOCATIONID) = _cacheItem.ToStockLocationStockLocationID))
-                          Select row
+                          Select row).ToList()
                 Catch ex As Exception
                     ' Wraps the inner exception so the failure names this list while keeping the
                     ' original cause.
                     Throw New Exception("Linq filtering exception for StockLocationMovement_List", ex)
                 End Try
 
-                ' The query is deferred. Count and CopyToDataTable each enumerate it over
-                ' MasterData.
+                ' The query has already run inside the Try. Count and CopyToDataTable read the
+                ' list.
                 If _dr IsNot Nothing AndAlso _dr.Count > 0 Then
                     ' CopyToDataTable throws when the sequence has no rows, which is why the empty
                     ' case below takes another route.

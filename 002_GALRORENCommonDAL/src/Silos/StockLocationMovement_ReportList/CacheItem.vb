@@ -168,9 +168,9 @@ Public Class CacheItem
         If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
             Dim LinqResult As IEnumerable(Of DataRow)
             Try
-                ' Where is deferred. The predicate first runs when Count and CopyToDataTable
-                ' enumerate below, so exceptions raised while testing rows surface there and not
-                ' inside this Try. Each of those two calls runs the predicate over every row
+                ' ToList runs the predicate here, before Count and CopyToDataTable below, so
+                ' exceptions raised while testing rows surface inside this Try. Those two calls
+                ' read the list and do not run the predicate
                 ' again.
                 LinqResult = MasterData.AsEnumerable.Where(
                     Function(row)
@@ -250,7 +250,7 @@ Public Class CacheItem
                     Function(row)
                         Return row
                     End Function
-                )
+                ).ToList()
             Catch ex As Exception
                 ' The original exception is kept as InnerException. The message names the report
                 ' so the failure can be traced.

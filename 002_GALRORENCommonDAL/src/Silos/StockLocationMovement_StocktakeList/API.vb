@@ -339,7 +339,7 @@ Public Class CacheItem
                 ' so rows holding DBNull never match a given location.
                 FilteredData = (From row In MasterData
                                 Where (If(oFilteredCacheItem.StocktakeStockLocationID IsNot Nothing, row.Field(Of Integer?)(Fields.STOCKTAKESTOCKLOCATIONID) = oFilteredCacheItem.StocktakeStockLocationID, True))
-                                Select row)
+                                Select row).ToList()
 
             Catch ex As Exception
 

@@ -76,12 +76,12 @@ Namespace Silos.StockLocationStatus
                 Dim _LinqResult As IEnumerable(Of DataRow)
 
                 Try
-                    ' The query is deferred and only runs when it is counted below.
-                    _LinqResult = From row In MasterData
+                    ' ToList runs the query here, inside the Try, before it is counted below.
+                    _LinqResult = (From row In MasterData
                                   Where If(_CacheItemReturn.IsAllDeliveryPallet = False, True, _CacheItemReturn.IsAllDeliveryPallet = True AndAlso row.Field(Of Boolean)(Fields.ISALLDELIVERYPALLET) = True) _
                                   AndAlso If(_CacheItemReturn.IsAllStockCage = False, True, _CacheItemReturn.IsAllStockCage = True AndAlso row.Field(Of Boolean)(Fields.ISALLSTOCKCAGE) = True) _
                                   AndAlso If(_CacheItemReturn.IsAllDispatchPallet = False, True, _CacheItemReturn.IsAllDispatchPallet = True AndAlso row.Field(Of Boolean)(Fields.ISALLDISPATCHPALLET) = True)
-                                  Select row
+                                  Select row).ToList()
 
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for StockLocationStatus", ex)

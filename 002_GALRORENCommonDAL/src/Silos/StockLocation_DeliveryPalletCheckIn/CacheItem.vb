@@ -80,13 +80,13 @@ Namespace Silos.StockLocation_DeliveryPalletCheckIn
             If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
                 Dim LinqFilteredList As IEnumerable(Of DataRow)
                 Try
-                    ' The query runs lazily, when Count and CopyToDataTable enumerate it below.
+                    ' ToList runs the query here, inside the Try, before Count and CopyToDataTable below.
                     ' Name matching ignores case, and a null name in the row compares as an empty
                     ' string.
-                    LinqFilteredList = From row In MasterData
+                    LinqFilteredList = (From row In MasterData
                                        Where (If(NewCacheItem.DeliveryPalletStockLocationID Is Nothing, True, row.Field(Of Integer?)(Fields.DELIVERYPALLETSTOCKLOCATIONID) = NewCacheItem.DeliveryPalletStockLocationID)) _
                                        AndAlso (If(NewCacheItem.DeliveryPalletStockLocationName Is Nothing, True, If(row.Field(Of String)(Fields.DELIVERYPALLETSTOCKLOCATIONNAME), "").ToUpper = NewCacheItem.DeliveryPalletStockLocationName.ToUpper)) _
-                                       Select row
+                                       Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception($"Linq filtering exception for StockLocation_DeliveryPalletCheckIn", ex)
                 End Try

@@ -80,18 +80,18 @@ Public Class CacheItem
         ' A Nothing filter matches every row. A set filter keeps only rows whose column equals it,
         ' and a row with a NULL column never matches. For example, (5, Nothing, Nothing, Nothing)
         ' keeps only rows with SALESORDERID 5.
-        dvc = From row In MasterData
+        dvc = (From row In MasterData
               Where (c.SalesOrderID Is Nothing OrElse (c.SalesOrderID IsNot Nothing AndAlso (row.Field(Of Integer?)(Fields.SALESORDERID) = c.SalesOrderID))) AndAlso
                     (c.LocationID Is Nothing OrElse (c.LocationID IsNot Nothing AndAlso (row.Field(Of Integer?)(Fields.LOCATIONID) = c.LocationID))) AndAlso
                     (c.ParentStockLocationID Is Nothing OrElse (c.ParentStockLocationID IsNot Nothing AndAlso (row.Field(Of Integer?)(Fields.PARENTSTOCKLOCATIONID) = c.ParentStockLocationID))) AndAlso
                     (c.StockLocationStatusID Is Nothing OrElse (c.StockLocationStatusID IsNot Nothing AndAlso (row.Field(Of Integer?)(Fields.STOCKLOCATIONSTATUSID) = c.StockLocationStatusID)))
-              Select row
+              Select row).ToList()
       Catch ex As Exception
         Throw New System.Exception("Linq filtering exception for StockLocation_DeliveryPalletList", ex)
       End Try
 
-      ' The query is deferred, so a missing column or wrong type in Field fails here at Count,
-      ' outside the Try above.
+      ' The query has already run inside the Try above, so a missing column or wrong type in
+      ' Field failed there, not here at Count.
       If dvc IsNot Nothing AndAlso dvc.Count > 0 Then
         ' CopyToDataTable throws on an empty sequence, which is why the Count check comes first.
         c.MasterData = dvc.CopyToDataTable

@@ -71,13 +71,13 @@ Namespace Silos.StockLocation_DispatchLayerSimpleList
         Dim filteredData As IEnumerable(Of DataRow)
 
         Try
-          ' The query is deferred, so row access happens at Count and CopyToDataTable below,
-          ' outside this Try.
+          ' ToList runs the query here, so row access happens inside this Try, not at Count
+          ' and CopyToDataTable below.
           filteredData = _
             (From row In MasterData.AsEnumerable
              Where ' WARNING! Any changes made here must be reflected in the DataHelper.ImplementsLinqFilter function
                 (Not applyItem.IsActive OrElse (applyItem.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE)))
-             Select row)
+             Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for StockLocation_DispatchLayerSimpleList", ex)
         End Try

@@ -110,7 +110,7 @@ Namespace Silos.StockLocation_DispatchPalletIsCompleteOrClosedList
 
         Try
           'Do the linq....  Man! this IS a vile line of code, and yes, it does work & I love it!
-          dr = Me.MasterData.AsEnumerable.Where(Function(row) (ciLinq.DispatchOrderID Is Nothing OrElse row.Field(Of Integer?)(Fields.DISPATCHORDERID) = ciLinq.DispatchOrderID) AndAlso (ciLinq.DispatchPalletStockLocationName Is Nothing OrElse (If(row.Field(Of String)(Fields.DISPATCHPALLETSTOCKLOCATIONNAME), "").ToUpper = ciLinq.DispatchPalletStockLocationName.ToUpper)) AndAlso (ciLinq.LocationID Is Nothing OrElse row.Field(Of Integer?)(Fields.LOCATIONID) = ciLinq.LocationID) AndAlso (ciLinq.StockLocationStockLocationID Is Nothing OrElse row.Field(Of Integer?)(Fields.STOCKLOCATIONSTOCKLOCATIONID) = ciLinq.StockLocationStockLocationID)).Select(Function(row) row)
+          dr = Me.MasterData.AsEnumerable.Where(Function(row) (ciLinq.DispatchOrderID Is Nothing OrElse row.Field(Of Integer?)(Fields.DISPATCHORDERID) = ciLinq.DispatchOrderID) AndAlso (ciLinq.DispatchPalletStockLocationName Is Nothing OrElse (If(row.Field(Of String)(Fields.DISPATCHPALLETSTOCKLOCATIONNAME), "").ToUpper = ciLinq.DispatchPalletStockLocationName.ToUpper)) AndAlso (ciLinq.LocationID Is Nothing OrElse row.Field(Of Integer?)(Fields.LOCATIONID) = ciLinq.LocationID) AndAlso (ciLinq.StockLocationStockLocationID Is Nothing OrElse row.Field(Of Integer?)(Fields.STOCKLOCATIONSTOCKLOCATIONID) = ciLinq.StockLocationStockLocationID)).Select(Function(row) row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for " & "StockLocation_DispatchPalletIsCompleteOrClosedList", ex)
         End Try

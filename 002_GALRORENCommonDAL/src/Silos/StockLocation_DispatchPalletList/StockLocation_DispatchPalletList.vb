@@ -48,20 +48,20 @@ Partial Public Class CacheItem
             Try
                 'Set up Lambda query on the StockLocation_DispatchPalletList master DataTable
                 ' Linq condition handler for exact matches .. empty sql parameter values will be ignored
-                FilteredResults = From row In MasterData.AsEnumerable()
+                FilteredResults = (From row In MasterData.AsEnumerable()
                                   Where (_CacheItem.DispatchPalletStockLocationName Is Nothing OrElse (_CacheItem.DispatchPalletStockLocationName IsNot Nothing AndAlso If(row.Field(Of String)(Fields.DISPATCHPALLETSTOCKLOCATIONNAME), "").ToUpper() = _CacheItem.DispatchPalletStockLocationName.ToUpper())) _
 AndAlso (Not _CacheItem.LocationID.HasValue OrElse (_CacheItem.LocationID.HasValue AndAlso row.Field(Of Int32?)(Fields.LOCATIONID) = _CacheItem.LocationID)) _
 AndAlso (Not _CacheItem.DispatchOrderID.HasValue OrElse (_CacheItem.DispatchOrderID.HasValue AndAlso row.Field(Of Int32?)(Fields.DISPATCHORDERID) = _CacheItem.DispatchOrderID)) _
 AndAlso (Not _CacheItem.DispatchLoadID.HasValue OrElse (_CacheItem.DispatchLoadID.HasValue AndAlso row.Field(Of Int32?)(Fields.DISPATCHLOADID) = _CacheItem.DispatchLoadID)) _
 AndAlso (Not _CacheItem.DispatchToClientID.HasValue OrElse (_CacheItem.DispatchToClientID.HasValue AndAlso row.Field(Of Int32?)(Fields.DISPATCHTOCLIENTID) = _CacheItem.DispatchToClientID)) _
 AndAlso (Not _CacheItem.StockLocationStockLocationID.HasValue OrElse (_CacheItem.StockLocationStockLocationID.HasValue AndAlso row.Field(Of Int32?)(Fields.STOCKLOCATIONSTOCKLOCATIONID) = _CacheItem.StockLocationStockLocationID))
-                                  Select row 'Return the whole row - you must keep this here
+                                  Select row).ToList() 'Return the whole row - you must keep this here
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for StockLocation_DispatchPalletList", ex)
             End Try
 
-            ' The query is deferred, so reading row fields happens here rather than inside the Try
-            ' above.
+            ' The query has already run inside the Try above, so row fields were read there rather
+            ' than here.
             If FilteredResults IsNot Nothing AndAlso FilteredResults.Count > 0 Then 'Create the filtered table based on returned records
                 _CacheItem.MasterData = FilteredResults.CopyToDataTable()
             Else

@@ -108,17 +108,17 @@ Public Class CacheItem
       Dim drRows As IEnumerable(Of DataRow)
 
       Try
-        ' The query is deferred, so rows are first read at Count and CopyToDataTable below,
-        ' outside this Try.
+        ' ToList runs the query here, so rows are read inside this Try, not at Count and
+        ' CopyToDataTable below.
         drRows =
-          From row In MasterData
+          (From row In MasterData
                             Where (Not NewCacheItem.IsActive OrElse (NewCacheItem.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE)) = True) _
                           And (If(NewCacheItem.LocationID IsNot Nothing, If(NewCacheItem.LocationID Is Nothing, False, row.Field(Of Integer?)(Fields.LOCATIONID) = NewCacheItem.LocationID), True)) _
                           And (If(NewCacheItem.ParentStockLocationID IsNot Nothing, If(NewCacheItem.ParentStockLocationID Is Nothing, False, row.Field(Of Integer?)(Fields.PARENTSTOCKLOCATIONID) = NewCacheItem.ParentStockLocationID), True)) _
                           And (If(NewCacheItem.StockLocationName IsNot Nothing, If(NewCacheItem.StockLocationName Is Nothing, False, (If(row.Field(Of String)(Fields.STOCKLOCATIONNAME), "")).ToUpper = NewCacheItem.StockLocationName.ToUpper), True)) _
                           And (If(NewCacheItem.ConsignmentClientID IsNot Nothing, If(NewCacheItem.ConsignmentClientID Is Nothing, False, row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = NewCacheItem.ConsignmentClientID), True)) _
                           And (Not NewCacheItem.IsInternal OrElse (NewCacheItem.IsInternal AndAlso row.Field(Of Boolean)(Fields.ISINTERNAL)) = True) _
-                          Select row
+                          Select row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for StockLocation_HandlingUnitList", ex)
       End Try

@@ -76,15 +76,15 @@ Public Class CacheItem
         If Me.LinqParameters IsNot Nothing AndAlso Me.LinqParameters.Count > 0 Then
             Dim rowCollection As IEnumerable(Of DataRow)
             Try
-                ' Where is deferred, so only errors raised while building the query are wrapped
-                ' here. Row-level errors, such as a missing column, surface when Count runs below.
+                ' ToList runs the query here, so row-level errors, such as a missing column, are
+                ' wrapped here too, not raised when Count runs below.
                 rowCollection = Me.MasterData.AsEnumerable.
                     Where(Function(row) _
                         (Not HasAsset OrElse (HasAsset AndAlso row.Field(Of Boolean)(Fields.HASASSET))) AndAlso
                         (StockLocationStockLocationID Is Nothing OrElse (Not StockLocationStockLocationID Is Nothing AndAlso row.Field(Of Integer?)(Fields.STOCKLOCATIONSTOCKLOCATIONID) = StockLocationStockLocationID)) AndAlso
                         (StockLocationTypeID Is Nothing OrElse (Not StockLocationTypeID Is Nothing AndAlso row.Field(Of Integer?)(Fields.STOCKLOCATIONTYPEID) = StockLocationTypeID)) AndAlso
                         (Not HasNoAsset OrElse (HasNoAsset AndAlso row.Field(Of Boolean)(Fields.HASNOASSET)))
-                    ).Select(Function(row) row)
+                    ).Select(Function(row) row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for StockLocation_ItemList", ex)
             End Try

@@ -76,8 +76,8 @@ Namespace Silos.StockLocation_ItemReportList
 
             If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
                 Dim filtered As IEnumerable(Of DataRow)
-                ' The query is deferred; rows are read at Count and CopyToDataTable below, outside
-                ' this Try.
+                ' ToList runs the query here; rows are read inside this Try, not at Count and
+                ' CopyToDataTable below.
                 Try
 
                     ' A flag filters only when True, so asking for False returns both kinds of
@@ -87,7 +87,7 @@ Namespace Silos.StockLocation_ItemReportList
                                     AndAlso If(subsetCacheItem.HasNoAsset = True, row.Field(Of Boolean)(Fields.HASNOASSET) = subsetCacheItem.HasNoAsset, True) _
                                     AndAlso If(subsetCacheItem.StockLocationStockLocationID IsNot Nothing, subsetCacheItem.StockLocationStockLocationID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.STOCKLOCATIONSTOCKLOCATIONID) = subsetCacheItem.StockLocationStockLocationID, True) _
                                     AndAlso If(subsetCacheItem.StockLocationTypeID IsNot Nothing, subsetCacheItem.StockLocationTypeID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.STOCKLOCATIONTYPEID) = subsetCacheItem.StockLocationTypeID, True)
-                                Select row)
+                                Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for StockLocation_ItemReportList", ex)
                 End Try

@@ -84,11 +84,11 @@ Public Class CacheItem
       Dim TmpEnum As IEnumerable(Of DataRow)
 
       Try
-        TmpEnum = From row As DataRow In Me.MasterData
+        TmpEnum = (From row As DataRow In Me.MasterData
                   Where (_CacheItem.StockLocationID Is Nothing OrElse (_CacheItem.StockLocationID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.STOCKLOCATIONID) = _CacheItem.StockLocationID)) AndAlso
                         (_CacheItem.IsActive = False OrElse (_CacheItem.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE))) AndAlso
                         (_CacheItem.StockLocationName Is Nothing OrElse (_CacheItem.StockLocationName IsNot Nothing AndAlso If(row.Field(Of String)(Fields.STOCKLOCATIONNAME), "").ToUpper = _CacheItem.StockLocationName.ToUpper))
-                  Select row
+                  Select row).ToList()
       Catch ex As Exception
         Throw New Exception("Linq filtering exception for StockLocation_SimpleList", ex)
       End Try

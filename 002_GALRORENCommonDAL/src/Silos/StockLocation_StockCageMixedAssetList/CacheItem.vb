@@ -221,13 +221,13 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
 																 True,
 																 If(CBool(HasMixedRepatriation AndAlso row.Field(Of Boolean)(Fields.HASMIXEDREPATRIATION)), True, False)
 													 ))
-								  Select row).Select(Function(row) row)
+								  Select row).Select(Function(row) row).ToList()
 							Catch ex As Exception
 									Throw New Exception("Linq filtering exception for StockLocation_StockCageMixedAssetList", ex)
 							End Try
 
-							' The query is deferred, so Count runs the filter and CopyToDataTable
-							' runs it a second time.
+							' The filter has already run inside the Try, so Count and
+							' CopyToDataTable read the list.
 							If rows IsNot Nothing AndAlso rows.Count > 0 Then
 									.MasterData = rows.CopyToDataTable
 							Else

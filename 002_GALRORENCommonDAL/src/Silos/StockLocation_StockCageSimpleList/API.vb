@@ -189,7 +189,7 @@ Namespace Silos.StockLocation_StockCageSimpleList
                 Try
                     ' A requested ID of Nothing keeps every row. Otherwise only rows whose column
                     ' equals the requested ID are kept.
-                    results = (From row In MasterData.AsEnumerable() Where CBool(newCacheItem.HandlingUnitStockLocationID.HasValue = False OrElse (newCacheItem.HandlingUnitStockLocationID.HasValue AndAlso row.Field(Of Integer?)(Fields.HANDLINGUNITSTOCKLOCATIONID) = newCacheItem.HandlingUnitStockLocationID)) Select row)
+                    results = (From row In MasterData.AsEnumerable() Where CBool(newCacheItem.HandlingUnitStockLocationID.HasValue = False OrElse (newCacheItem.HandlingUnitStockLocationID.HasValue AndAlso row.Field(Of Integer?)(Fields.HANDLINGUNITSTOCKLOCATIONID) = newCacheItem.HandlingUnitStockLocationID)) Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for StockLocation_StockCageSimpleList", ex)
                 End Try

@@ -56,10 +56,10 @@ Public Class CacheItem
             Try
                 ' With IsActive False every row is kept. With True only rows whose ISACTIVE column
                 ' is True are kept.
-                data = From row In MasterData
+                data = (From row In MasterData
                        Where _
                         Not item.IsActive OrElse (item.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE))
-                       Select row
+                       Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for StockLocation_StockLayerList", ex)
             End Try

@@ -50,10 +50,10 @@ Public Class CacheItem
         If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
             Dim tmpResponse As IEnumerable(Of DataRow)
             Try
-                tmpResponse = From row As DataRow In MasterData
+                tmpResponse = (From row As DataRow In MasterData
                               Where (Not response.IsActive OrElse
 (response.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE)))
-                              Select row
+                              Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for StockLocation_StockLayerSimpleList", ex)
             End Try

@@ -70,11 +70,11 @@ Public Class CacheItem
             Try
                 ' Name matching is whole-value and case-insensitive: "bay 3" matches "BAY 3" but
                 ' not "BAY 30". A null name counts as empty.
-                tmpResponse = From row As DataRow In MasterData
+                tmpResponse = (From row As DataRow In MasterData
                               Where (Not response.IsActive OrElse (response.IsActive AndAlso row.Field(Of Boolean)(Fields.ISACTIVE))) AndAlso
  (response.StockLocationName Is Nothing OrElse (response.StockLocationName IsNot Nothing AndAlso If(row.Field(Of String)(Fields.STOCKLOCATIONNAME), String.Empty).ToUpper = response.StockLocationName.ToUpper)) AndAlso
 (Not response.IsNotUnknown OrElse (response.IsNotUnknown AndAlso row.Field(Of Boolean)(Fields.ISNOTUNKNOWN)))
-                              Select row
+                              Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for StockLocation_StockLocationList", ex)
             End Try

@@ -69,7 +69,7 @@ Namespace Silos.StockLocation_Summary
         Try
           rows = (From row In MasterData.AsEnumerable
                   Where (Not result.HasNoAsset) OrElse (result.HasNoAsset AndAlso row.Field(Of Boolean)(Fields.HASNOASSET) = True)
-                  Select row)
+                  Select row).ToList()
         Catch e As Exception
           Throw New Exception("Linq filtering exception for StockLocation_Summary", e)
         End Try

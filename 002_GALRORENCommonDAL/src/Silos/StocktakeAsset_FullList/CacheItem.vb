@@ -91,9 +91,9 @@ Namespace Silos.StocktakeAsset_FullList
 
                 Dim filteredRows As IEnumerable(Of DataRow)
 
-                ' Where is deferred: the lambda runs during Count and CopyToDataTable below, so
-                ' errors raised inside it are not wrapped by this Catch, and the filter runs once
-                ' per enumeration.
+                ' ToList runs the lambda here, not during Count and CopyToDataTable below, so
+                ' errors raised inside it are wrapped by this Catch, and the filter runs only
+                ' once.
                 Try
 
                     ' A Nothing filter passes every row without reading that column. The name
@@ -105,7 +105,7 @@ Namespace Silos.StocktakeAsset_FullList
                                     If(filteredCacheItem.StocktakeStockLocationID Is Nothing, True, If(Not filteredCacheItem.StocktakeStockLocationID.HasValue, False, row.Field(Of Integer?)(Fields.STOCKTAKESTOCKLOCATIONID) = filteredCacheItem.StocktakeStockLocationID)) _
                                     AndAlso If(filteredCacheItem.StocktakeItemStatusID Is Nothing, True, If(Not filteredCacheItem.StocktakeItemStatusID.HasValue, False, row.Field(Of Integer?)(Fields.STOCKTAKEITEMSTATUSID) = filteredCacheItem.StocktakeItemStatusID)) _
                                     AndAlso If(filteredCacheItem.StocktakeStockLocationName Is Nothing, True, If(row.Field(Of String)(Fields.STOCKTAKESTOCKLOCATIONNAME), "").ToUpper = filteredCacheItem.StocktakeStockLocationName.ToUpper)
-                            End Function).Select(Function(row As DataRow) row)
+                            End Function).Select(Function(row As DataRow) row).ToList()
 
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for StocktakeAsset_FullList", ex)

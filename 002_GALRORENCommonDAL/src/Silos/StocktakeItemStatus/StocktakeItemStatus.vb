@@ -265,12 +265,12 @@ Public Class CacheItem
             Try
                 ' Each filter applies only when set. A Nothing ID or a False flag passes every
                 ' row, and a True flag keeps only rows whose column is True.
-                rows = From row In currentCacheItem.MasterData
+                rows = (From row In currentCacheItem.MasterData
                        Where (Not newCacheItem.StocktakeItemStatusID.HasValue OrElse (newCacheItem.StocktakeItemStatusID.HasValue AndAlso row.Field(Of System.Nullable(Of Integer))(Fields.STOCKTAKEITEMSTATUSID) = newCacheItem.StocktakeItemStatusID)) AndAlso
                              (Not newCacheItem.IsUserOption OrElse (newCacheItem.IsUserOption AndAlso row.Field(Of Boolean)(Fields.ISUSEROPTION))) AndAlso
                              (Not newCacheItem.IsAllAsset OrElse (newCacheItem.IsAllAsset AndAlso row.Field(Of Boolean)(Fields.ISALLASSET))) AndAlso
                              (Not newCacheItem.IsAllItem OrElse (newCacheItem.IsAllItem AndAlso row.Field(Of Boolean)(Fields.ISALLITEM)))
-                       Select row
+                       Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for StocktakeItemStatus", ex)
             End Try

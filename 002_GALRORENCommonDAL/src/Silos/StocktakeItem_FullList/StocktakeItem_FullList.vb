@@ -311,7 +311,7 @@ Public Class CacheItem
                                   (Not result.StocktakeItemStatusID.HasValue OrElse result.StocktakeItemStatusID = row.Field(Of Integer?)(Fields.STOCKTAKEITEMSTATUSID)) AndAlso
                                   If(result.IsAllNotPending, If(result.IsAllNotPending AndAlso row.Field(Of Boolean)(Fields.ISALLNOTPENDING), True, False), True) AndAlso
                                   If(result.IsAllPending, If(result.IsAllPending AndAlso row.Field(Of Boolean)(Fields.ISALLPENDING), True, False), True)
-                ).Select(Function(row) row)
+                ).Select(Function(row) row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for StocktakeItem_FullList", ex)
             End Try

@@ -72,9 +72,9 @@ Namespace Silos.StocktakeStockLocation_DispatchPalletList
                 Try
                     ' A null STOCKLOCATIONNAME compares as an empty string, and both sides are
                     ' upper-cased, so "bay 3" matches "BAY 3".
-                    results = From row In MasterData
+                    results = (From row In MasterData
                               Where If(newCacheItem.StockLocationName IsNot Nothing, newCacheItem.StockLocationName IsNot Nothing AndAlso If(row.Field(Of String)(Fields.STOCKLOCATIONNAME), "").ToUpper = newCacheItem.StockLocationName.ToUpper, True)
-                              Select row
+                              Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for StocktakeStockLocation_DispatchPalletList", ex)
                 End Try

@@ -89,12 +89,12 @@ Namespace Silos.StocktakeStockLocation_SimpleList
                 (Not cache.IsInternal OrElse (cache.IsInternal AndAlso row.Field(Of Boolean)(Fields.ISINTERNAL))) And
                 (Not cache.IsNotCompleteOrCancelled OrElse (cache.IsNotCompleteOrCancelled AndAlso row.Field(Of Boolean)(Fields.ISNOTCOMPLETEORCANCELLED))) And
                 (Not cache.IsStockCageAssetWithReSort OrElse (cache.IsStockCageAssetWithReSort AndAlso row.Field(Of Boolean)(Fields.ISSTOCKCAGEASSETWITHRESORT)))
-          Select row)
+          Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for StocktakeStockLocation_SimpleList", ex)
         End Try
         ' CopyToDataTable throws on an empty sequence, so zero matches yield a Clone: same
-        ' columns, no rows. Count runs the query once and CopyToDataTable runs it again.
+        ' columns, no rows. Count and CopyToDataTable read the list built inside the Try.
         If linqRows IsNot Nothing AndAlso linqRows.Count > 0 Then
           cache.MasterData = linqRows.CopyToDataTable
         Else

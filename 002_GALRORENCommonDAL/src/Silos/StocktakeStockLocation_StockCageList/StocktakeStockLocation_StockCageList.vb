@@ -202,7 +202,7 @@ Namespace Silos.StocktakeStockLocation_StockCageList
           Where (If(cache.StockLocationName IsNot Nothing,
           If(cache.StockLocationName IsNot Nothing, If(row.Field(Of String)(Fields.STOCKLOCATIONNAME), "").ToUpper() = cache.StockLocationName.ToUpper, False),
           True))
-          Select row)
+          Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for StocktakeStockLocation_StockCageList", ex)
         End Try

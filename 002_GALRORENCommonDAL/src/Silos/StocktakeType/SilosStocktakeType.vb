@@ -223,12 +223,12 @@ Namespace Silos.StocktakeType
         Dim rows As IEnumerable(Of DataRow) = Nothing
 
         Try
-          ' The query is deferred. It runs at rows.Count and again at CopyToDataTable, so errors
-          ' raised while reading a row surface there, outside this Try.
-          rows = From row In MasterData.AsEnumerable
+          ' ToList runs the query here, not at rows.Count and CopyToDataTable, so errors
+          ' raised while reading a row surface inside this Try.
+          rows = (From row In MasterData.AsEnumerable
                  Where filteredItem.StocktakeTypeID Is Nothing OrElse
                        (filteredItem.StocktakeTypeID.HasValue AndAlso row.Field(Of Nullable(Of Integer))(Fields.STOCKTAKETYPEID) = filteredItem.StocktakeTypeID)
-                 Select row
+                 Select row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for StocktakeType", ex)
         End Try

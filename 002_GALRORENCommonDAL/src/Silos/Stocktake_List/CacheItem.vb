@@ -98,7 +98,7 @@ Public Class CacheItem
                                  (_CacheItem.StocktakeTypeID Is Nothing OrElse (_CacheItem.StocktakeTypeID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.STOCKTAKETYPEID) = _CacheItem.StocktakeTypeID)) AndAlso
                                  (_CacheItem.ConsignmentClientID Is Nothing OrElse (_CacheItem.ConsignmentClientID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.CONSIGNMENTCLIENTID) = _CacheItem.ConsignmentClientID)) AndAlso
                                  (_CacheItem.StocktakeStatusID Is Nothing OrElse (_CacheItem.StocktakeStatusID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.STOCKTAKESTATUSID) = _CacheItem.StocktakeStatusID))
-                           Select row)
+                           Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for Stocktake_List", ex)
             End Try

@@ -64,7 +64,7 @@ Public Class CacheItem
 				' A type of Nothing keeps every cached row for the location.
 				results = (From row In Me.MasterData()
 				           Where (_CacheItem.StocktakeTypeID Is Nothing OrElse (_CacheItem.StocktakeTypeID IsNot Nothing AndAlso row.Field(Of Integer?)(Fields.STOCKTAKETYPEID) = _CacheItem.StocktakeTypeID))
-				           Select row)
+				           Select row).ToList()
             Catch ex As Exception
                 Throw New Exception("Linq filtering exception for Stocktake_SimpleList", ex)
             End Try

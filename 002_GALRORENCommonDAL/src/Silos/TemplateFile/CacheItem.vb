@@ -54,10 +54,10 @@ Public Class CacheItem
                 Try
                     ' A null ID keeps every row. Field maps DBNull to Nothing, and Nothing = ID is
                     ' not True, so rows with a null TEMPLATEFILEID are dropped.
-                    rows = From row In Me.MasterData
+                    rows = (From row In Me.MasterData
                            Where
                                (TemplateFileID Is Nothing OrElse row.Field(Of Integer?)(Fields.TEMPLATEFILEID) = TemplateFileID)
-                           Select row
+                           Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception(message:="Linq filtering exception for TemplateFile", innerException:=ex)
                 End Try

@@ -53,9 +53,9 @@ Public Class CacheItem
                 Dim rows As IEnumerable(Of DataRow)
                 Try
                     ' A Nothing TrafficLightID keeps every row.
-                    rows = From row In MasterData
+                    rows = (From row In MasterData
                            Where If(c.TrafficLightID.HasValue, row.Field(Of Integer?)(Fields.TRAFFICLIGHTID) = c.TrafficLightID, True)
-                           Select row
+                           Select row).ToList()
                 Catch ex As Exception
                     Throw New Exception("Linq filtering exception for TrafficLight", ex)
                 End Try

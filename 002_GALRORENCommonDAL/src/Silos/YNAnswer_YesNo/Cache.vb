@@ -84,7 +84,7 @@ Namespace Silos.YNAnswer_YesNo
         Try
           rows = MasterData.AsEnumerable.
           Where(Function(row As DataRow) (Not newCacheItem.YNAnswerID.HasValue OrElse row.Field(Of Integer?)(Fields.YNANSWERID) = newCacheItem.YNAnswerID)
-                 ).Select(Function(row) row)
+                 ).Select(Function(row) row).ToList()
         Catch ex As Exception
           Throw New Exception("Linq filtering exception for YNAnswer_YesNo", ex)
         End Try
