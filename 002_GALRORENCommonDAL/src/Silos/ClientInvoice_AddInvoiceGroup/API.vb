@@ -62,6 +62,9 @@ Public Class API
                 Dim cmd As New SqlCommand
                 ' Taken before the connection opens, so the recorded duration includes the open.
                 Dim startTicks As Long = Date.Now.Ticks
+                ' The builder is created before the handler is attached, so this call's PRINT
+                ' output goes into a new, empty buffer.
+                Me._infoMessage = New System.Text.StringBuilder
                 Try
                     ' Open the connection to the database and set up the SqlCommand
                     If conn.OpenConn(Me._appDbCredentials.Server, Me._appDbCredentials.Database, Me._appDbCredentials.UserName, Me._appDbCredentials.Password) = False Then
@@ -75,9 +78,6 @@ Public Class API
                     cmd.Parameters.AddRange(SQLParameters.ToArray)
 
                     ' Start monitoring for PRINT results
-                    Me._infoMessage = New System.Text.StringBuilder
-                    ' The builder is created before the handler is attached, so this call's PRINT
-                    ' output goes into a new, empty buffer.
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
 
                     ' Execute the Stored Procedure
