@@ -43,6 +43,14 @@ Public Class DALTests
     Assert.True(third.Success, third.ExtendedErrorMessage)
     Assert.NotEqual(first.CacheItemID, third.CacheItemID)
 
+    ' An expired entry is read afresh also when a fresher one was cached before it; the fresher one stays.
+    Dim fresh = dal.Address_ByDispatchOrderID.Get(1, 1)
+    Dim expired = dal.Address_ByDispatchOrderID.Get(1, 2)
+    Assert.True(expired.Success, expired.ExtendedErrorMessage)
+    expired.ExpiryDateTime = Date.Now.AddMinutes(-1)
+    Assert.NotEqual(expired.CacheItemID, dal.Address_ByDispatchOrderID.Get(1, 2).CacheItemID)
+    Assert.Equal(fresh.CacheItemID, dal.Address_ByDispatchOrderID.Get(1, 1).CacheItemID)
+
     ' DBProcData's CacheExpiryMins counts minutes: a list kept 1 minute is still served 2 seconds later.
     RunSql(_db, "UPDATE dbo.DBProcData SET CacheExpiryMins = 1 WHERE ProcID = 16085")
     Try
