@@ -225,7 +225,7 @@ Public Class CSVExportHelper
             ' .NET Core default is False. The desktop's opener takes the path (Mono's shell-execute
             ' runs only programs).
             Dim info = New ProcessStartInfo("explorer.exe", Chr(34) & FileFullName & Chr(34)) With {.UseShellExecute = True}
-            Process.Start(info)
+            Process.Start(info)?.Dispose()
         Catch ex As Exception
             result = False
             _errorMessage = ex.Message
