@@ -321,7 +321,7 @@ Public Class SecurityHelper
         Dim masterDB As New AppDBService()
         masterDB.OpenConn(appDbService.DBConnection.AppDbCredentials.Server, "master", appDbService.DBConnection.AppDbCredentials.UserName, appDbService.DBConnection.AppDbCredentials.Password)
 
-        Dim loginCacheItem As CacheItem = masterDB.ExecuteSqlSelect($"SELECT Name As LoginName FROM sys.sql_logins WHERE is_policy_checked = 1" & $" AND name COLLATE DATABASE_DEFAULT LIKE ('{QuoteSqlText(appDbService.APPNAMESPACE.ToLower).Replace("\", "\\").Replace("[", "\[").Replace("_", "\_").Replace("%", "\%")}\_%') ESCAPE '\'")
+        Dim loginCacheItem As CacheItem = masterDB.ExecuteSqlSelect($"SELECT Name As LoginName FROM sys.sql_logins WHERE is_policy_checked = 1" & $" AND name COLLATE DATABASE_DEFAULT LIKE ('{LoginPrefixPattern(appDbService.APPNAMESPACE.ToLower)}') ESCAPE '\'")
         If Not loginCacheItem.Success Then
             masterDB.CloseConn()
             Return New GALROREN.Common.Structures.JobHelperResult(loginCacheItem.ExtendedErrorMessage)
@@ -583,7 +583,7 @@ Public Class SecurityHelper
         Dim appNamespace As String = appDbService.APPNAMESPACE.ToLower
         Dim masterDB As New AppDBService()
         masterDB.OpenConn(appDbService.DBConnection.AppDbCredentials.Server, "master", appDbService.DBConnection.AppDbCredentials.UserName, appDbService.DBConnection.AppDbCredentials.Password)
-        Dim loginCacheItem As CacheItem = masterDB.ExecuteSqlSelect($"SELECT Name As LoginName FROM sys.sql_logins WHERE type_desc = 'SQL_LOGIN'" & $" AND name COLLATE DATABASE_DEFAULT LIKE ('{QuoteSqlText(appNamespace).Replace("\", "\\").Replace("[", "\[").Replace("_", "\_").Replace("%", "\%")}\_%') ESCAPE '\'")
+        Dim loginCacheItem As CacheItem = masterDB.ExecuteSqlSelect($"SELECT Name As LoginName FROM sys.sql_logins WHERE type_desc = 'SQL_LOGIN'" & $" AND name COLLATE DATABASE_DEFAULT LIKE ('{LoginPrefixPattern(appNamespace)}') ESCAPE '\'")
         If Not loginCacheItem.Success Then
             masterDB.CloseConn()
             Return New GALROREN.Common.Structures.JobHelperResult(loginCacheItem.ExtendedErrorMessage)
@@ -615,6 +615,14 @@ Public Class SecurityHelper
 
     Private Shared Function QuoteSqlText(value As String) As String
         Return If(value, "").Replace("'", "''")
+    End Function
+
+    ''' <summary>
+    ''' The LIKE pattern, quoted, of the logins named "&lt;appNamespace&gt;_...", for use with ESCAPE '\': the namespace's own
+    ''' \ [ _ % match only themselves.
+    ''' </summary>
+    Private Shared Function LoginPrefixPattern(appNamespace As String) As String
+        Return QuoteSqlText(appNamespace).Replace("\", "\\").Replace("[", "\[").Replace("_", "\_").Replace("%", "\%") & "\_%"
     End Function
 
 #Region "HTTP calls to web service"
