@@ -65,41 +65,43 @@ Public Class ReportingTests
         Return pages
     End Function
 
+    ''' <summary>The first page's height and its content operators, in points.</summary>
+    Private Shared Function FirstPageOperators(pdf As Byte()) As (Height As Double, Operators As List(Of COperator))
+        Using document = PdfReader.Open(New IO.MemoryStream(pdf), PdfDocumentOpenMode.Import)
+            Dim page = document.Pages(0)
+            Return (page.Height.Point, ContentReader.ReadContent(page).OfType(Of COperator)().ToList())
+        End Using
+    End Function
+
+    Private Shared Function Number(operand As CObject) As Double
+        Return If(TypeOf operand Is CReal, CType(operand, CReal).Value, CType(operand, CInteger).Value)
+    End Function
+
     ''' <summary>Each text shown on the first page with the distance of its baseline from the page top, in points.</summary>
     Private Shared Function PdfTextTops(pdf As Byte()) As Dictionary(Of String, Double)
         Dim tops As New Dictionary(Of String, Double)
-        Using document = PdfReader.Open(New IO.MemoryStream(pdf), PdfDocumentOpenMode.Import)
-            Dim page = document.Pages(0)
-            Dim y As Double = 0
-            For Each op In ContentReader.ReadContent(page).OfType(Of COperator)()
-                Select Case op.OpCode.Name
-                    Case "BT" : y = 0
-                    Case "Td" : y += If(TypeOf op.Operands(1) Is CReal, CType(op.Operands(1), CReal).Value, CType(op.Operands(1), CInteger).Value)
-                    Case "Tj" : tops(CType(op.Operands(0), CString).Value) = page.Height.Point - y
-                End Select
-            Next
-        End Using
+        Dim page = FirstPageOperators(pdf)
+        Dim y As Double = 0
+        For Each op In page.Operators
+            Select Case op.OpCode.Name
+                Case "BT" : y = 0
+                Case "Td" : y += Number(op.Operands(1))
+                Case "Tj" : tops(CType(op.Operands(0), CString).Value) = page.Height - y
+            End Select
+        Next
         Return tops
     End Function
 
     ''' <summary>Top (from the page top) and height, in points, of each rectangle drawn on the first page.</summary>
     Private Shared Function PdfRectangleTops(pdf As Byte()) As List(Of KeyValuePair(Of Double, Double))
-        Dim rectangles As New List(Of KeyValuePair(Of Double, Double))
-        Using document = PdfReader.Open(New IO.MemoryStream(pdf), PdfDocumentOpenMode.Import)
-            Dim page = document.Pages(0)
-            For Each op In ContentReader.ReadContent(page).OfType(Of COperator)().Where(Function(o) o.OpCode.Name = "re")
-                Dim n = op.Operands.Select(Function(o) If(TypeOf o Is CReal, CType(o, CReal).Value, CType(o, CInteger).Value)).ToList()
-                rectangles.Add(New KeyValuePair(Of Double, Double)(page.Height.Point - n(1) - n(3), n(3)))
-            Next
-        End Using
-        Return rectangles
+        Dim page = FirstPageOperators(pdf)
+        Return page.Operators.Where(Function(o) o.OpCode.Name = "re").
+            Select(Function(op) New KeyValuePair(Of Double, Double)(page.Height - Number(op.Operands(1)) - Number(op.Operands(3)), Number(op.Operands(3)))).ToList()
     End Function
 
     ''' <summary>How many straight lines (border sides) the first page draws.</summary>
     Private Shared Function PdfLineCount(pdf As Byte()) As Integer
-        Using document = PdfReader.Open(New IO.MemoryStream(pdf), PdfDocumentOpenMode.Import)
-            Return ContentReader.ReadContent(document.Pages(0)).OfType(Of COperator)().Count(Function(op) op.OpCode.Name = "l")
-        End Using
+        Return FirstPageOperators(pdf).Operators.Where(Function(op) op.OpCode.Name = "l").Count
     End Function
 
     Private Shared Sub CollectStrings(sequence As CSequence, texts As List(Of String))
