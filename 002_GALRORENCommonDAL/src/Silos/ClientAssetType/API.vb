@@ -11,10 +11,6 @@ Namespace Silos.ClientAssetType
   ''' </summary>
   Public Class API
     Private ReadOnly _appDbCredentials As GALROREN.Common.DAL.Framework.AppDBCredentials
-    ''' <summary>
-    ''' Not used by Execute, which collects server messages in a buffer of its own for each call.
-    ''' </summary>
-    Private _infoMessage As Text.StringBuilder
 
     Friend Property CacheItemList As New BlockingCollection(Of Framework.CacheItem)
     Friend Property CacheName As String = "ClientAssetType"
@@ -106,13 +102,6 @@ Namespace Silos.ClientAssetType
       End Try
 
     End Function
-
-    ''' <summary>
-    ''' Appends one line for each server message.
-    ''' </summary>
-    Private Sub Proc_InfoMessage(sender As Object, e As SqlInfoMessageEventArgs)
-      _infoMessage.AppendLine(e.Message)
-    End Sub
 
   End Class
 

@@ -7,10 +7,6 @@ Namespace Silos.ClientInvoiceLineType_IsSelected
   Public Class API
 
     Private ReadOnly _appDbCredentials As AppDBCredentials
-    ''' <summary>
-    ''' Not used by Execute, which collects server info messages in a builder of its own for each call.
-    ''' </summary>
-    Private _infoMessage As StringBuilder
 
     Friend Property CacheItemList As New BlockingCollection(Of CacheItem)
     Friend Property CacheName As String = "ClientInvoiceLineType_IsSelected"
@@ -110,10 +106,6 @@ Namespace Silos.ClientInvoiceLineType_IsSelected
       End Try
 
     End Function
-
-    Private Sub Proc_InfoMessage(sender As Object, e As SqlClient.SqlInfoMessageEventArgs)
-      Me._infoMessage.AppendLine(e.Message)
-    End Sub
 
   End Class
 

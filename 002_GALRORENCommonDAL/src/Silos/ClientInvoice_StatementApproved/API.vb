@@ -15,10 +15,6 @@ Namespace Silos.ClientInvoice_StatementApproved
 
 #Region " Class Level Fields "
     Private ReadOnly _appDbCredentials As Framework.AppDBCredentials
-    ''' <summary>
-    ''' This is filled by Proc_InfoMessage; Execute keeps its own per-call buffer instead.
-    ''' </summary>
-    Private _infoMessage As System.Text.StringBuilder
 #End Region
 
 #Region " Properties "
@@ -244,13 +240,6 @@ Namespace Silos.ClientInvoice_StatementApproved
       End Try
 
     End Function
-
-    Private Sub Proc_InfoMessage(sender As Object, e As SqlClient.SqlInfoMessageEventArgs)
-
-      ' capture information message
-      _infoMessage.AppendLine(e.Message)
-
-    End Sub
 
 
 #End Region
