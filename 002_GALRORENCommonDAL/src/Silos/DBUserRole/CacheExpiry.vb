@@ -206,6 +206,7 @@ Public Class CacheExpiry
       .DBUserRole_InvalidSQLRole.CacheItemList.Clear
       .DBUserRole_MissingSQLRole.CacheItemList.Clear
       .DBUserRoleSecurity.CacheItemList.Clear
+      .DBUserRoleSecurity_IsFullAccess.CacheItemList.Clear
       .DBUserRoleSecurity_List.CacheItemList.Clear
       .Permissions.CacheItemList.Clear
       .Permissions_Web.CacheItemList.Clear
@@ -228,8 +229,8 @@ Public Class CacheExpiry
   End Sub
 
   ''' <summary>
-  ''' Run after a role delete. It clears the same lists in the same order as ExpireSaveRelatedCache,
-  ''' plus DBUserRoleSecurity_IsFullAccess. Like the save routine, it takes no role identifier and
+  ''' Run after a role delete. It clears the same lists in the same order as ExpireSaveRelatedCache.
+  ''' Like the save routine, it takes no role identifier and
   ''' has no Try block, so an exception from any Clear leaves the lists after that line holding
   ''' their entries.
   ''' </summary>
@@ -412,8 +413,7 @@ Public Class CacheExpiry
       .DBUserRole_InvalidSQLRole.CacheItemList.Clear
       .DBUserRole_MissingSQLRole.CacheItemList.Clear
       .DBUserRoleSecurity.CacheItemList.Clear
-      ' Only the delete path clears DBUserRoleSecurity_IsFullAccess. ExpireSaveRelatedCache leaves
-      ' its entries in place.
+      ' Both the save and delete paths clear DBUserRoleSecurity_IsFullAccess.
       .DBUserRoleSecurity_IsFullAccess.CacheItemList.Clear
       .DBUserRoleSecurity_List.CacheItemList.Clear
       .Permissions.CacheItemList.Clear
