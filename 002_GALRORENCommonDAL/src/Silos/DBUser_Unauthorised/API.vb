@@ -97,6 +97,7 @@ Namespace Silos.DBUser_Unauthorised
                         sqlConn.CloseConn()
                     End If
                     sqlConn.Dispose()
+                    sqlCmd.Dispose()
                 End Try
                 Return pr
             Finally
