@@ -62,8 +62,9 @@ Public Class API
 			' Created before the Try so the Finally block can test its Connection.
 			Dim _cmd As New SqlClient.SqlCommand
 			Dim startTicks As Long = DateTime.Now.Ticks
-			'PRINT messages from sql appended to this json
-			_infoMessage = New StringBuilder
+			'PRINT messages from sql appended to this json, one builder per call
+			Dim infoMessage As New StringBuilder
+			Dim infoHandler As SqlClient.SqlInfoMessageEventHandler = Sub(sender, e) infoMessage.AppendLine(e.Message)
 			Try
 				'open
 				If Not _dbConn.OpenConn(Me._appDbCredentials.Server, Me._appDbCredentials.Database, Me._appDbCredentials.UserName, Me._appDbCredentials.Password) Then Throw New Exception(_dbConn.ConnectionError)
@@ -80,7 +81,7 @@ Public Class API
 
 					' Attached before execution so messages raised during the run are captured. It
 					' is detached in Finally.
-					AddHandler .Connection.InfoMessage, AddressOf Me.Proc_InfoMessage
+					AddHandler .Connection.InfoMessage, infoHandler
 
 					'execute 
 					.ExecuteNonQuery()
@@ -99,12 +100,13 @@ Public Class API
 
 			Finally
 				' Set in Finally, so messages gathered before a failure are still returned.
-				item.Information = _infoMessage
+				item.Information = infoMessage
 				' Connection is still Nothing if OpenConn failed before assignment.
-				If _cmd.Connection IsNot Nothing Then RemoveHandler _cmd.Connection.InfoMessage, AddressOf Me.Proc_InfoMessage
+				If _cmd.Connection IsNot Nothing Then RemoveHandler _cmd.Connection.InfoMessage, infoHandler
 				CacheExpiry.ExpireProcessRelatedCache()
 				_dbConn?.CloseConn()
 				_dbConn.Dispose()
+				_cmd.Dispose()
 			End Try
 
 			Return item
@@ -114,15 +116,6 @@ Public Class API
 		End Try
 
 	End Function
-
-    ''' <summary>
-    ''' One builder per instance, replaced on each Execute, so overlapping calls on one instance
-    ''' share it.
-    ''' </summary>
-    Private _infoMessage As StringBuilder
-	Private Sub Proc_InfoMessage(sender As Object, e As SqlClient.SqlInfoMessageEventArgs)
-		_infoMessage.AppendLine(e.Message)
-	End Sub
 
 #End Region 'Process
 
