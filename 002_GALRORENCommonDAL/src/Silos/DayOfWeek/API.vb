@@ -91,10 +91,10 @@ Public Class API
                         da.Fill(dt)
                         dt.EndLoadData()
                         ' With MaxRows 500 and 620 rows, 500 are kept and IsMaxRows is set. With
-                        ' MaxRows 0, CopyToDataTable throws on the empty result.
+                        ' MaxRows 0, an empty table with the same columns is kept.
                         If dt.Rows.Count > currentItem.MaxRows Then
                             currentItem.IsMaxRows = True
-                            dt = dt.AsEnumerable.Take(currentItem.MaxRows).CopyToDataTable
+                            dt = If(currentItem.MaxRows > 0, dt.AsEnumerable.Take(currentItem.MaxRows).CopyToDataTable, dt.Clone())
                         End If
                         currentItem.MasterData = dt
                         ' Only successful loads are cached, so a failure is retried on the next
