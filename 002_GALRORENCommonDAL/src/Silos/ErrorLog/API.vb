@@ -216,7 +216,11 @@ Namespace Silos.ErrorLog
             result.Finalise(selectedUserId,,cacheResult.ExtendedErrorMessage,,, False)
             Return result
           End If
-          ' This expects the user lookup to return at least one row.
+          ' An empty user lookup fails the save before the first row is read.
+          If GeneralHelpers.IsEmpty(cacheResult.Data) Then
+            result.Finalise(selectedUserId,,"The current user could not be found",,, False)
+            Return result
+          End If
           selectedUserId = cacheResult.Data.Rows(0).Field(Of String)(DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
           cacheResult = APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, cacheResult.Data.Rows(0).Field(Of Integer)(DBUser_DALSecurity.Fields.USERROLEID))
           If Not cacheResult.Success Then
