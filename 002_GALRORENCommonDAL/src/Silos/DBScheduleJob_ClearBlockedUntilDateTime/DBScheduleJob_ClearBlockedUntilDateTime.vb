@@ -79,6 +79,7 @@ Namespace Silos.DBScheduleJob_ClearBlockedUntilDateTime
                     CacheExpiry.ExpireProcessRelatedCache()
                     If DBAccess IsNot Nothing Then DBAccess.CloseConn()
                     DBAccess.Dispose()
+                    DBProcCmd.Dispose()
                 End Try
                 Return _result
             Finally

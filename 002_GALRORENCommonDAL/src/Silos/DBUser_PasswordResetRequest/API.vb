@@ -113,6 +113,7 @@ Public Class API
                     procConnection.CloseConn()
                 End If
                 procConnection.Dispose()
+                cmd.Dispose()
             End Try
 
             Return Result

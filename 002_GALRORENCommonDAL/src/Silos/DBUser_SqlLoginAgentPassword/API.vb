@@ -81,6 +81,7 @@ Namespace Silos.DBUser_SqlLoginAgentPassword
 						Conn.CloseConn()
 					End If
 					Conn.Dispose()
+					Proc.Dispose()
 				End Try
 				Return PPR
 			Finally

@@ -116,6 +116,7 @@ Public Class API
                 CacheExpiry.ExpireProcessRelatedCache()
                 If connection IsNot Nothing Then connection.CloseConn()
                 connection.Dispose()
+                command.Dispose()
             End Try
 
             Return procResult
