@@ -22,7 +22,6 @@ Public Class API
 #Region "Member Vars"
 
 	Private ReadOnly _appDbCredentials As AppDBCredentials
-	Private _infoMessage As Text.StringBuilder
 
 #End Region
 
@@ -126,7 +125,8 @@ Public Class API
 			Dim ticksStart As Long = Date.Now.Ticks
 
 			' A fresh buffer per call, filled while the handler is attached.
-			_infoMessage = New Text.StringBuilder
+			Dim infoMessage As New Text.StringBuilder
+			Dim infoHandler As SqlInfoMessageEventHandler = Sub(sender, e) infoMessage.AppendLine(e.Message)
 			Try
 
 				' A failed open becomes an exception so it is finalised like any other error.
@@ -139,7 +139,7 @@ Public Class API
 
 				cmd.Parameters.AddRange(params.ToArray)
 
-				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+				AddHandler cmd.Connection.InfoMessage, infoHandler
 
 				cmd.ExecuteNonQuery()
 
@@ -159,11 +159,11 @@ Public Class API
 				result.Finalise(compositeUserName, ticksStart, exception:=e)
 
 			Finally
-				result.Information = _infoMessage
+				result.Information = infoMessage
 				' Connection is assigned only after a successful open, so it is Nothing when
 				' opening failed.
 				If Not cmd.Connection Is Nothing Then
-					RemoveHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+					RemoveHandler cmd.Connection.InfoMessage, infoHandler
 				End If
 
 				'expire all related cache
@@ -184,10 +184,6 @@ Public Class API
 		End Try
 
 	End Function
-
-	Private Sub Proc_InfoMessage(ByVal sender As Object, ByVal e As SqlInfoMessageEventArgs)
-		_infoMessage.AppendLine(e.Message)
-	End Sub
 
 End Class
 

@@ -22,7 +22,6 @@ Public Class API
 #Region "Member Vars"
 
 	Private ReadOnly _appDbCredentials As AppDBCredentials
-	Private _infoMessage As Text.StringBuilder
 
 #End Region
 
@@ -114,7 +113,8 @@ Public Class API
 			Dim cmd As New SqlCommand
 			Dim ticksStart As Long = Date.Now.Ticks
 
-			_infoMessage = New Text.StringBuilder
+			Dim infoMessage As New Text.StringBuilder
+			Dim infoHandler As SqlInfoMessageEventHandler = Sub(sender, e) infoMessage.AppendLine(e.Message)
 			Try
 
 				' A failed open becomes an exception and is finalised like other errors.
@@ -127,7 +127,7 @@ Public Class API
 
 				cmd.Parameters.AddRange(params.ToArray)
 
-				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+				AddHandler cmd.Connection.InfoMessage, infoHandler
 
 				cmd.ExecuteNonQuery()
 
@@ -151,10 +151,10 @@ Public Class API
 				result.Finalise(compositeUserName, ticksStart, exception:=e)
 
 			Finally
-				result.Information = _infoMessage
+				result.Information = infoMessage
 				' Connection is still Nothing if opening failed.
 				If Not cmd.Connection Is Nothing Then
-					RemoveHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+					RemoveHandler cmd.Connection.InfoMessage, infoHandler
 				End If
 
 				'expire all related cache
@@ -175,10 +175,6 @@ Public Class API
 		End Try
 
 	End Function
-
-	Private Sub Proc_InfoMessage(ByVal sender As Object, ByVal e As SqlInfoMessageEventArgs)
-		_infoMessage.AppendLine(e.Message)
-	End Sub
 
 End Class
 

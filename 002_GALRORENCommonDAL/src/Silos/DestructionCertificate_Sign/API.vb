@@ -11,7 +11,6 @@ Public Class API
 
     Private ReadOnly _appDbCredentials As AppDBCredentials
 
-    Private _infoMessage As StringBuilder
     Friend Property CacheItemList As BlockingCollection(Of CacheItem) = New BlockingCollection(Of CacheItem)
     Friend Property CacheName As String = "DestructionCertificate_Sign"
 
@@ -58,9 +57,10 @@ Public Class API
             ' Taken before the connection opens, so the recorded time includes connecting.
             Dim procStart As Long = DateTime.Now.Ticks
 
-            ' A new builder for each run, so server messages from earlier calls are not
-            ' carried over.
-            _infoMessage = New StringBuilder
+            ' A new builder for each run, so server messages from earlier or parallel calls
+            ' are not carried over.
+            Dim infoMessage As New StringBuilder
+            Dim infoHandler As SqlInfoMessageEventHandler = Sub(sender, e) infoMessage.AppendLine(e.Message)
             Try
 
                 ' A failed open is thrown as a general Exception so it reaches Finalise through
@@ -75,7 +75,7 @@ Public Class API
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(procParams.ToArray)
 
-                    AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+                    AddHandler cmd.Connection.InfoMessage, infoHandler
                     cmd.ExecuteNonQuery()
 
                     ' The web cache expiry is recorded only outside the web host, and only after
@@ -94,10 +94,10 @@ Public Class API
             Catch ex As Exception
                 procResult.Finalise(errorMessage:=errorMessage, startTimer:=procStart, exception:=ex)
             Finally
-                procResult.Information = _infoMessage
+                procResult.Information = infoMessage
                 ' Detached before closing so this handler does not stay attached to the
                 ' connection.
-                If cmd.Connection IsNot Nothing Then RemoveHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage
+                If cmd.Connection IsNot Nothing Then RemoveHandler cmd.Connection.InfoMessage, infoHandler
                 ' Runs in Finally, so related cached data is expired even when the procedure
                 ' fails.
                 CacheExpiry.ExpireProcessRelatedCache()
@@ -114,10 +114,6 @@ Public Class API
         Return procResult
 
     End Function
-
-    Private Sub Proc_InfoMessage(sender As Object, e As SqlInfoMessageEventArgs)
-        _infoMessage.AppendLine(e.Message)
-    End Sub
 
 End Class
 End Namespace
