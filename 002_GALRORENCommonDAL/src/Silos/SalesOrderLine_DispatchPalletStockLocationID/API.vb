@@ -118,6 +118,7 @@ Namespace Silos.SalesOrderLine_DispatchPalletStockLocationID
 
 					End If
 					oConn.Dispose()
+					oCmd.Dispose()
 				End Try
 
 				Return objRes
