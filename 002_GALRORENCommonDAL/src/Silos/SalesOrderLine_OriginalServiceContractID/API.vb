@@ -87,6 +87,7 @@ Namespace Silos.SalesOrderLine_OriginalServiceContractID
                         connection.CloseConn()
                     End If
                     connection.Dispose()
+                    command.Dispose()
                 End Try
             Finally
                 ' Outer Finally hides the indicator even if building the parameters throws, which
