@@ -155,6 +155,7 @@ Public Class API
                 CacheExpiry.ExpireProcessRelatedCache()
                 If conn IsNot Nothing Then conn.CloseConn()
                 conn.Dispose()
+                comm.Dispose()
             End Try
             Return result
         Finally

@@ -94,6 +94,7 @@ Namespace Silos.SalesOrder_CheckIn
                     End If
 
                     connection.Dispose()
+                    command.Dispose()
                 End Try
                 Return result
             Finally

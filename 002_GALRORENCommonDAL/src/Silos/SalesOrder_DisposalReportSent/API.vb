@@ -105,6 +105,7 @@ Public Class API
                 CacheExpiry.ExpireProcessRelatedCache()
                 If Not Connection Is Nothing Then Connection.CloseConn()
                 Connection.Dispose()
+                Command.Dispose()
             End Try
 
             '// Return ProcResult
