@@ -56,6 +56,39 @@ Public Class AssetFlowTests
     Assert.True(contract.Data.Rows.Cast(Of DataRow).Single().Field(Of Boolean)(Silos.SalesOrderLine_ServiceContractID.Fields.ISSERVICECONTRACTLOOKUPCOMPLETE))
   End Sub
 
+  ''' <summary>Order Details' check-in button: a new order offers Complete Check In, which marks the expected lines not
+  ''' checked in Missing, as its question says; Undo Check In gives them back as delivered, and the order back to
+  ''' Delivered, where its check-in can be completed again. The checked-in refresh job changes neither.</summary>
+  <Fact>
+  Public Sub CompletedCheckInMarksTheLinesNotCheckedInMissingAndUndoGivesThemBack()
+    Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Dim orderFlag = Function(field As String) _dal.SalesOrder.Get(order.ReturnValue).GetSingleValue(Of Boolean)(field)
+    Assert.True(orderFlag(Silos.SalesOrder.Fields.ISNOTCHECKEDIN))
+    Dim lines = {"AF-CI-IN", "AF-CI-OUT"}.Select(Function(serial) _dal.SalesOrderLine.Save(serial, order.ReturnValue, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).ReturnValue).ToArray()
+    Assert.True(_dal.SalesOrder_Delivery.Execute(order.ReturnValue, 100, 7, 1).Success)
+    Dim cage = "C" & _dal.StockLocation_AddStockCage.Execute(Nothing, 2, 1).ReturnValue
+    Dim checkInLine = Sub(serial As String, lineID As Integer?) Assert.True(_dal.SalesOrderLine_CheckIn.Execute(SalesOrderID:=order.ReturnValue, AssetSerialNo:=serial, SalesOrderLineID:=lineID,
+                                                                            StockCageStockLocationName:=cage, StockLayerStockLocationName:="1").Success)
+    checkInLine("AF-CI-IN", lines(0))
+    Dim notCheckedIn = Function()
+                         Dim row = _dal.SalesOrderLine_List.Get(order.ReturnValue, Nothing, Nothing, Nothing, Nothing).Data.Select("ASSETSERIALNO = 'AF-CI-OUT'").Single()
+                         Return {row.Field(Of String)(Silos.SalesOrderLine_List.Fields.ASSETSTATUSNAME), row.Field(Of String)(Silos.SalesOrderLine_List.Fields.ASSETMATCHTYPENAME)}
+                       End Function
+
+    Dim complete = _dal.SalesOrder_CheckIn.Execute(order.ReturnValue, False)
+    Assert.True(complete.Success, complete.ExtendedErrorMessage)
+    Assert.Equal({"Missing", "Missing"}, notCheckedIn())
+    Assert.True(_dal.SalesOrderLine_CheckedInRefresh.Execute().Success)
+    Assert.True(orderFlag(Silos.SalesOrder.Fields.ISCHECKEDIN))
+
+    Assert.True(_dal.SalesOrder_CheckIn.Execute(order.ReturnValue, True).Success)
+    Assert.Equal({"Order Delivered", "Expected Asset"}, notCheckedIn())
+    Assert.Equal("Delivered", _dal.SalesOrder.Get(order.ReturnValue).GetSingleValue(Of String)(Silos.SalesOrder.Fields.SALESORDERSTATUSNAME))
+    checkInLine("AF-CI-OUT", lines(1))
+    Assert.True(_dal.SalesOrderLine_CheckedInRefresh.Execute().Success)
+    Assert.True(orderFlag(Silos.SalesOrder.Fields.ISNOTCHECKEDIN))
+  End Sub
+
   <Fact>
   Public Sub CheckedInAssetStandsInItsLayerAndTheLayerCompletesOnlyWithAssets()
     Dim placed = CheckIn("AF-LAYER")

@@ -105,7 +105,7 @@ BEGIN
     WHERE o.salesorderid = $1;
 END $$;
 
--- Completes (Undo: reopens) the check-in of a consignment order.
+-- Completes (Undo: reopens, back to Delivered) the check-in of a consignment order.
 CREATE FUNCTION dbo.usp_ProcessSalesOrder_CheckIn(salesorderid integer DEFAULT NULL, undo boolean DEFAULT NULL)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
@@ -113,12 +113,17 @@ BEGIN
         RAISE EXCEPTION '*No assets have been checked in on this Consignment Order';
     END IF;
     UPDATE dbo.salesorder o SET ischeckedin = NOT coalesce($2, false), isnotcheckedin = coalesce($2, false),
-        salesorderstatusid = CASE WHEN coalesce($2, false) THEN 8 ELSE 4 END,
+        salesorderstatusid = CASE WHEN coalesce($2, false) THEN 3 ELSE 4 END,
         checkedintext = CASE WHEN coalesce($2, false) THEN NULL ELSE to_char(localtimestamp, 'DD/MM/YYYY HH24:MI') END
     WHERE o.salesorderid = $1;
     IF NOT FOUND THEN
         RAISE EXCEPTION '*Consignment Order % does not exist', $1;
     END IF;
+    -- the lines not checked in are marked Missing (status and match type); Undo gives them back as delivered, expected
+    UPDATE dbo.salesorderline l SET assetstatusid = CASE WHEN coalesce($2, false) THEN 4 ELSE 5 END,
+        assetmatchtypeid = CASE WHEN coalesce($2, false) THEN 1 ELSE 5 END,
+        filterassetmatchtypeid = CASE WHEN coalesce($2, false) THEN 1 ELSE 5 END
+    WHERE l.salesorderid = $1 AND l.checkedindate IS NULL AND (l.assetstatusid = 5) = coalesce($2, false);
 END $$;
 
 -- A check-in photo taken later: the line gets the photo and the cage and layer the asset now goes to.

@@ -8,7 +8,7 @@ CREATE SEQUENCE IF NOT EXISTS dbo.salesorderno_seq;
 SELECT setval('dbo.salesorderno_seq', coalesce((SELECT max(o.salesorderno) FROM dbo.salesorder o), 0) + 1, false);
 ALTER TABLE dbo.salesorder ALTER COLUMN salesorderstatusid SET DEFAULT 1,
     ALTER COLUMN salesorderno SET DEFAULT nextval('dbo.salesorderno_seq'),
-    ALTER COLUMN isnotconfirmed SET DEFAULT true, ALTER COLUMN trafficlightid SET DEFAULT 2;
+    ALTER COLUMN isnotconfirmed SET DEFAULT true, ALTER COLUMN isnotcheckedin SET DEFAULT true, ALTER COLUMN trafficlightid SET DEFAULT 2;
 -- A new service contract is Pending until it is confirmed (ServiceContract.Details' Confirm).
 ALTER TABLE dbo.servicecontract ALTER COLUMN ispending SET DEFAULT true, ALTER COLUMN servicecontractstatusname SET DEFAULT 'Pending',
     ALTER COLUMN trafficlightid SET DEFAULT 2;

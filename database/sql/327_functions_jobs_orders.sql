@@ -125,14 +125,13 @@ BEGIN
     RAISE NOTICE '% certificate(s) of destruction generated', n;
 END $$;
 
--- Silos/SalesOrderLine_CheckedInRefresh (job 543): each order's counts of lines checked in and not, and whether
--- all are.
+-- Silos/SalesOrderLine_CheckedInRefresh (job 543): each order's counts of lines checked in and not. Whether the
+-- order is checked in is left to its Complete Check In (usp_ProcessSalesOrder_CheckIn).
 CREATE FUNCTION dbo.usp_ProcessSalesOrderLine_CheckedInRefresh()
 RETURNS void LANGUAGE plpgsql AS $$
 DECLARE n integer;
 BEGIN
-    UPDATE dbo.SalesOrder o SET SalesOrderLineCheckedInCount = c.checkedin, SalesOrderLineNotCheckedInCount = c.lines - c.checkedin,
-           IsCheckedIn = c.lines > 0 AND c.checkedin = c.lines, IsNotCheckedIn = NOT (c.lines > 0 AND c.checkedin = c.lines)
+    UPDATE dbo.SalesOrder o SET SalesOrderLineCheckedInCount = c.checkedin, SalesOrderLineNotCheckedInCount = c.lines - c.checkedin
     FROM (SELECT s.SalesOrderID, count(l.SalesOrderLineID)::int AS lines, count(l.CheckedInDate)::int AS checkedin
           FROM dbo.SalesOrder s LEFT JOIN dbo.SalesOrderLine l ON l.SalesOrderID = s.SalesOrderID GROUP BY s.SalesOrderID) c
     WHERE o.SalesOrderID = c.SalesOrderID;
