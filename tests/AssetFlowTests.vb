@@ -56,6 +56,16 @@ Public Class AssetFlowTests
     Assert.True(contract.Data.Rows.Cast(Of DataRow).Single().Field(Of Boolean)(Silos.SalesOrderLine_ServiceContractID.Fields.ISSERVICECONTRACTLOOKUPCOMPLETE))
   End Sub
 
+  ''' <summary>Asset Check In starts an expected line's asset from the type the line expects.</summary>
+  <Fact>
+  Public Sub ExpectedLineGivesCheckInItsAssetType()
+    Dim order = _dal.SalesOrder.Save(Nothing, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(_dal.SalesOrderLine.Save("AF-EXP", order.ReturnValue, Nothing, Nothing, 8, Nothing, Nothing, Nothing, Nothing, Nothing).Success)
+    Dim match = _dal.SalesOrderLine_AssetMatchTypeID.Get("AF-EXP", Nothing, Nothing, Nothing, order.ReturnValue, Nothing, Nothing).Data.Rows.Cast(Of DataRow).Single()
+    Assert.Equal({CInt(AssetMatchType.ExpectedAsset), 8}, {match.Field(Of Integer)(Silos.SalesOrderLine_AssetMatchTypeID.Fields.ASSETMATCHTYPEID),
+                                                         match.Field(Of Integer)(Silos.SalesOrderLine_AssetMatchTypeID.Fields.COMPOSITEASSETTYPEID)})
+  End Sub
+
   ''' <summary>Order Details' check-in button: a new order offers Complete Check In, which marks the expected lines not
   ''' checked in Missing, as its question says; Undo Check In gives them back as delivered, and the order back to
   ''' Delivered, where its check-in can be completed again. The checked-in refresh job changes neither.</summary>

@@ -447,14 +447,16 @@ $$;
 -- Asset (1); any other serial is a Foreign Asset Pending (4) when another client owns it (its asset's owner,
 -- or the asset owner library's client where the consignment client's library lacks it; that owner is its
 -- suggested owner), else an Additional Asset (2); with the asset of that serial where there is one, and the
--- suggested owner of the expected line.
+-- suggested owner of the expected line. The composite type, model, maker and year are the asset's, else the
+-- expected line's, for the check-in editor to start from.
 CREATE TYPE dbo."usp_getsalesorderline_assetmatchtypeid_row" AS ("assetid" integer, "assetid_manufacturerserialno" text, "assetid_moduleserialno" text, "assetmatchtypeid" integer, "assetmatchtypename" text, "assetserialno" text, "assettypeid" integer, "badgeclientid" integer, "compositeassetmodelid" integer, "compositeassettypeid" integer, "compositemanufacturerid" integer, "compositemanufactureyear" integer, "labelclientid" integer, "salesorderid" integer, "salesorderlineid" integer, "trafficlightid" integer, "compositeconsignmentclientid" integer, "compositesalesorderid" integer, "suggestedownerclientid" integer, "duplicatetext" text);
 CREATE FUNCTION dbo.usp_GetSalesOrderLine_AssetMatchTypeID(assetserialno text DEFAULT NULL, assettypeid integer DEFAULT NULL,
         badgeclientid integer DEFAULT NULL, labelclientid integer DEFAULT NULL, salesorderid integer DEFAULT NULL, duplicatetext text DEFAULT NULL)
 RETURNS SETOF dbo."usp_getsalesorderline_assetmatchtypeid_row" LANGUAGE sql STABLE AS $$
     SELECT a.assetid, a.manufacturerserialno, a.moduleserialno, m.assetmatchtypeid, m.assetmatchtypename, btrim($1),
-           coalesce($2, a.assettypeid), coalesce($3, a.badgeclientid), a.assetmodelid, coalesce($2, a.assettypeid), a.manufacturerid,
-           a.manufactureyear, coalesce($4, a.labelclientid), $5, l.salesorderlineid, m.assetmatchtypeid, o.consignmentclientid, $5,
+           coalesce($2, a.assettypeid), coalesce($3, a.badgeclientid), coalesce(a.assetmodelid, l.assetmodelid),
+           coalesce($2, a.assettypeid, l.assettypeid), coalesce(a.manufacturerid, l.manufacturerid),
+           coalesce(a.manufactureyear, l.manufactureyear), coalesce($4, a.labelclientid), $5, l.salesorderlineid, m.assetmatchtypeid, o.consignmentclientid, $5,
            coalesce(f.clientid, a.ownerclientid, l.suggestedownerclientid), $6
     FROM dbo.salesorder o
     LEFT JOIN dbo.salesorderline l ON l.salesorderid = o.salesorderid AND upper(l.assetserialno) = upper(btrim($1)) AND l.checkedindate IS NULL
