@@ -117,6 +117,7 @@ Namespace Silos.StockLocation_AddStockCage
                     CacheExpiry.ExpireProcessRelatedCache()
                     If dbConnection IsNot Nothing Then dbConnection.CloseConn()
                     dbConnection.Dispose()
+                    dbCommand.Dispose()
                 End Try
             Finally
                 ' The hourglass is hidden even if building the parameters throws.
