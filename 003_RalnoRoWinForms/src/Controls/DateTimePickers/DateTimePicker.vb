@@ -178,19 +178,19 @@ Partial Public Class DateTimePicker
 
     Private Sub DateTimePicker_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TelerikDateTimePicker.ValueChanged
 
-        ' Date-only mode removes any time part by formatting the value as dd/MM/yyyy and
-        ' converting it back to a date. A failed conversion clears the value.
+        ' Date-only mode removes any time part by keeping only the date part of the value.
+        ' A failure clears the value.
         If Not Me.HasTime AndAlso TelerikDateTimePicker.NullableValue.HasValue Then
 
             Try
-                TelerikDateTimePicker.NullableValue = Format(TelerikDateTimePicker.NullableValue, "dd/MM/yyyy")
+                TelerikDateTimePicker.NullableValue = TelerikDateTimePicker.NullableValue.Value.Date
 
             Catch ex As Exception
 
+                Dim message = String.Format("{0} applying the date '{1}', please try again", "An error occurred while", TelerikDateTimePicker.NullableValue)
+
                 ' Reset everything
                 TelerikDateTimePicker.NullableValue = Nothing
-
-                Dim message = String.Format("{0} applying the date '{1}', please try again", "An error occurred while", TelerikDateTimePicker.NullableValue)
                 RalnoRo.WinForms.Base.App.MainForm.LogHandledWindowsException("DateTimePicker.DateTimePicker_ValueChanged", message, Me.Name, ex)
 
                 Helpers.MessageBoxHelper.ShowOK(message, False)
