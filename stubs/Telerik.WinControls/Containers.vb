@@ -978,6 +978,9 @@ Namespace Telerik.WinControls.UI
 
     ''' <summary>A small borderless window in a screen corner that closes itself after a while.</summary>
     Public Class RadDesktopAlert
+        Inherits Component
+
+        Public Event Closed As EventHandler
         Public Property AutoClose As Boolean = True
         Public Property AutoCloseDelay As Integer = 10
         Public Property CaptionText As String
@@ -996,6 +999,7 @@ Namespace Telerik.WinControls.UI
             Dim left = If(ScreenPosition = AlertScreenPosition.BottomLeft OrElse ScreenPosition = AlertScreenPosition.TopLeft, area.Left, area.Right - popup.Width)
             Dim top = If(ScreenPosition = AlertScreenPosition.TopLeft OrElse ScreenPosition = AlertScreenPosition.TopRight OrElse ScreenPosition = AlertScreenPosition.TopCenter, area.Top, area.Bottom - popup.Height)
             popup.Location = New Point(left, top)
+            AddHandler popup.FormClosed, Sub() RaiseEvent Closed(Me, EventArgs.Empty)
             If AutoClose Then
                 Dim timer As New Timer With {.Interval = AutoCloseDelay * 1000}
                 AddHandler timer.Tick, Sub()

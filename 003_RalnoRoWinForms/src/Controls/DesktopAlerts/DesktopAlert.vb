@@ -21,6 +21,7 @@ Public Class DesktopAlert
         }
 
         DesktopAlert.ThemeName = ThemeResolutionService.ApplicationThemeName
+        AddHandler DesktopAlert.Closed, Sub(sender, e) DesktopAlert.Dispose()
 
         With DesktopAlert
             .Show()
