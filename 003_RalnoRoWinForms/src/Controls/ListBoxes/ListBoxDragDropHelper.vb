@@ -88,6 +88,7 @@ Namespace Controls.ListBoxes
                         ' The dropped data is not read. Every item in Outlook's current explorer
                         ' selection is saved instead.
                         Dim outlook As New Microsoft.Office.Interop.Outlook.Application()
+                        Dim savedPaths As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
                         For Each mail As Microsoft.Office.Interop.Outlook.MailItem In outlook.ActiveExplorer.Selection
                             Dim fileName = mail.Subject & ".msg" 'just saving the .msg format.. you can do it with other formats as well.
@@ -101,17 +102,23 @@ Namespace Controls.ListBoxes
                             ' "Café.msg" becomes "Caf.msg".
                             Dim result As Byte() = Encoding.Convert(Encoding.UTF8, Encoding.GetEncoding(Encoding.ASCII.EncodingName, New EncoderReplacementFallback(String.Empty), New DecoderExceptionFallback()), Encoding.UTF8.GetBytes(fileName))
                             fileName = Encoding.ASCII.GetString(result)
-                            ' Mails whose cleaned subjects match map to the same temp path, so a
-                            ' later save replaces the earlier file.
+                            ' Mails in one drop whose cleaned subjects match get a numbered
+                            ' name, so each keeps its own temp file.
                             Dim destination As String = Path.Combine(Path.GetTempPath(), fileName)
+                            Dim copyNumber As Integer = 1
+                            While savedPaths.Contains(destination)
+                                copyNumber += 1
+                                destination = Path.Combine(Path.GetTempPath(), String.Format("{0} ({1}).msg", Path.GetFileNameWithoutExtension(fileName), copyNumber))
+                            End While
 
-                            If (_isUnique And Not _listBox.TelerikListControl.Items.Contains(destination)) Or (Not _isUnique) Then
+                            If (_isUnique And Not _listBox.TelerikListControl.Items.Any(Function(i) i.Text = destination)) Or (Not _isUnique) Then
                                 ' Removes any earlier file at this path before the message is
                                 ' saved there.
                                 If File.Exists(destination) Then
                                     File.Delete(destination)
                                 End If
                                 mail.SaveAs(destination)
+                                savedPaths.Add(destination)
                                 ' The item value is the count before adding, which is the new
                                 ' item's index.
                                 _listBox.TelerikListControl.Items.Add(New RadListDataItem(destination, _listBox.TelerikListControl.Items.Count) With {.DataBoundItem = New ListBoxItem(Nothing, destination, 0)})
@@ -129,7 +136,7 @@ Namespace Controls.ListBoxes
                     ' Each entry is a full path. In unique mode, paths already in the list are
                     ' skipped.
                     For Each filePath In CType(data, String())
-                        If (_isUnique And Not _listBox.TelerikListControl.Items.Contains(filePath)) Or (Not _isUnique) Then
+                        If (_isUnique And Not _listBox.TelerikListControl.Items.Any(Function(i) i.Text = filePath)) Or (Not _isUnique) Then
                             _listBox.TelerikListControl.Items.Add(New RadListDataItem(filePath, _listBox.TelerikListControl.Items.Count) With {.DataBoundItem = New ListBoxItem(Nothing, filePath, 0)})
                         End If
                     Next
