@@ -25,6 +25,7 @@ Namespace Controls.PictureBoxes
 #Region "Private Variables"
 
         Private _memoryStream As MemoryStream
+        Private _ownedImage As System.Drawing.Image
 
 #End Region
 
@@ -45,11 +46,11 @@ Namespace Controls.PictureBoxes
 
                     If value Is Nothing Then
 
-                        WindowsPictureBox.Image = Nothing
+                        ShowOwnedImage(Nothing)
 
                     Else
 
-                        WindowsPictureBox.Image = New Bitmap(value)
+                        ShowOwnedImage(New Bitmap(value))
 
                     End If
 
@@ -75,22 +76,23 @@ Namespace Controls.PictureBoxes
                 _Image = value
                 Try
                     If _Image Is Nothing Then
-                        WindowsPictureBox.Image = Nothing
+                        ShowOwnedImage(Nothing)
                         ' Set the backcolor, otherwise the picture box is transparent and shows the previous image
                         WindowsPictureBox.BackColor = Drawing.ColorTranslator.FromHtml("#ecececec")
                     Else
                         ' GDI+ needs a stream-backed bitmap's stream to stay open for the bitmap's
                         ' lifetime. The stream is therefore kept in a field and closed only when
                         ' replaced.
-                        If _memoryStream IsNot Nothing Then
-                            _memoryStream.Close()
-                        End If
-                        _memoryStream = Nothing
-                        _memoryStream = New MemoryStream(_Image)
+                        Dim NewStream As New MemoryStream(_Image)
+                        Dim NewBitmap As New Bitmap(NewStream)
                         ' Nothing becomes Color.Empty, which clears the grey used for the empty
                         ' state.
                         WindowsPictureBox.BackColor = Nothing
-                        WindowsPictureBox.Image = New Bitmap(_memoryStream)
+                        ShowOwnedImage(NewBitmap)
+                        If _memoryStream IsNot Nothing Then
+                            _memoryStream.Close()
+                        End If
+                        _memoryStream = NewStream
                     End If
                     If WFSV.IsSuppressEvents = False Then
                         RaiseEvent ImageChanged(Me, Nothing)
@@ -223,6 +225,15 @@ Namespace Controls.PictureBoxes
 
         Public Overrides Sub ApplyAccessDenied()
             WindowsPictureBox.Visible = False
+        End Sub
+
+        Private Sub ShowOwnedImage(ByVal newImage As System.Drawing.Image)
+            Dim OldImage As System.Drawing.Image = _ownedImage
+            WindowsPictureBox.Image = newImage
+            _ownedImage = newImage
+            If OldImage IsNot Nothing Then
+                OldImage.Dispose()
+            End If
         End Sub
 
 #End Region
