@@ -151,7 +151,7 @@ Partial Public MustInherit Class MaskedTextBox(Of T)
         ' and Right get through. With a selection, typing still replaces it.
         If TelerikMaskedEditBox.Text.Length = MaxLength Then
 
-            If Not e.Modifiers Then
+            If e.Modifiers = Keys.None Then
 
                 If TelerikMaskedEditBox.SelectionLength = 0 Then
                     If (e.KeyCode <> Keys.Home) AndAlso (e.KeyCode <> Keys.End) AndAlso (e.KeyCode <> Keys.Delete) AndAlso (e.KeyCode <> Keys.Back) AndAlso (e.KeyCode <> Keys.Left) AndAlso (e.KeyCode <> Keys.Right) Then
