@@ -35,7 +35,7 @@ Public Module MessageBoxHelper
     ' Without defaultToYes, No (the second button) is the default.
     Dim defaultButton = MessageBoxDefaultButton.Button2
     If defaultToYes Then
-      defaultButton = MessageBoxDefaultButton.Button3
+      defaultButton = MessageBoxDefaultButton.Button1
     End If
 
     Return Show(messagePrompt, WFSV.AppTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question, defaultButton)
