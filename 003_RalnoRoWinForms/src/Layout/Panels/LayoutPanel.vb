@@ -101,7 +101,7 @@ Namespace Layout.Panels
                                 If Not viewCell.Padding Is Nothing _
                                     Then _
                                     viewCell.Control.Padding = viewCell.Padding
-                                rowPanel.Controls.Add(viewCell.Control, cellCounter, 1)
+                                rowPanel.Controls.Add(viewCell.Control, cellCounter, 0)
                                 If TypeOf viewCell.Control Is Controls.Base.BaseControl _
                                     AndAlso DirectCast(viewCell.Control, Controls.Base.BaseControl).IsStretchy _
                                     Then
@@ -122,7 +122,7 @@ Namespace Layout.Panels
                                 ' same slot. A cell with neither keeps only its column style.
                                 If Not viewCell.Report Is Nothing _
                                     Then _
-                                    rowPanel.Controls.Add(New ReportViewer(New ReportHelper(viewCell.Report)).Control, cellCounter, 1)
+                                    rowPanel.Controls.Add(New ReportViewer(New ReportHelper(viewCell.Report)).Control, cellCounter, 0)
                             End If
                         Next
                         rowCounter += 1
