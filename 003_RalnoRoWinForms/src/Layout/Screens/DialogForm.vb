@@ -79,9 +79,9 @@ Namespace Layout.Screens
         End Sub
 
         Private Sub Dialog_FormClosed() Handles Me.FormClosed
-            WFSV.LogUserActivity.Invoke($"{Configuration.FullName} Dialog Closed")
+            WFSV.LogUserActivity.Invoke($"{Configuration?.FullName} Dialog Closed")
             MainForm.DeregisterOpenDialog()
-            Configuration.ScreenClosed()
+            Configuration?.ScreenClosed()
         End Sub
 
     End Class
