@@ -88,13 +88,19 @@ Public Class PrintHelper
         Dim registryKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\GPL Ghostscript")
 
         'if not found default to nothing, will prompt user about GS install if got this far
-        If registryKey Is Nothing OrElse registryKey.GetSubKeyNames.Length = 0 Then Return Nothing
+        If registryKey Is Nothing OrElse registryKey.GetSubKeyNames.Length = 0 Then
+            registryKey?.Dispose()
+            Return Nothing
+        End If
 
         Dim versionKey As String = registryKey.GetSubKeyNames(0)
+        registryKey.Dispose()
         registryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey($"Software\GPL Ghostscript\{versionKey}")
         ' GS_LIB is a semicolon-separated list. Its first entry is used as the folder that
         ' should hold gswin64c.exe.
-        Return registryKey.GetValue("GS_LIB").ToString.Split(";"c)(0)
+        Using registryKey
+            Return registryKey.GetValue("GS_LIB").ToString.Split(";"c)(0)
+        End Using
     End Function
 
 End Class
