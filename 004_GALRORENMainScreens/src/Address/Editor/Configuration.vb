@@ -163,7 +163,7 @@ Namespace Address.Editor
     End Sub
 
     ''' <summary>
-    ''' Skips controls whose TabStop is False. Every step after the first searches forward. The
+    ''' Skips controls whose TabStop is False. Every step searches in the requested direction. The
     ''' counter ends the search: with the default limit of 50, the 51st call returns Nothing instead
     ''' of recursing forever.
     ''' </summary>
@@ -174,7 +174,7 @@ Namespace Address.Editor
       Dim nextControl As Control = Me.Screen.GetNextControl(currentControl, isForward)
 
       If Not nextControl Is Nothing AndAlso Not nextControl.TabStop Then
-        Return Me.GetNextControl(nextControl, True, currentIndex, limit)
+        Return Me.GetNextControl(nextControl, isForward, currentIndex, limit)
       End If
 
       Return nextControl
