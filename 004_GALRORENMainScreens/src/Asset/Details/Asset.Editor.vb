@@ -736,6 +736,7 @@ Namespace Asset.Details
       Catch ex As Exception
         _cfg.SetAbortAndClose(ex)
       Finally
+        WFSV.IsSuppressEvents = False
         If _cfg.IsAbortAndClose Then My.Forms.MainForm.ScreenCriticalError(_cfg)
       End Try
 
