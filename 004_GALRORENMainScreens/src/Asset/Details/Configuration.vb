@@ -431,7 +431,7 @@ Namespace Asset.Details
             Dim control As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
             If control IsNot Nothing AndAlso Not control.TabStop Then
-                Return GetNextControl(control, True, currentIndex, limit)
+                Return GetNextControl(control, isForward, currentIndex, limit)
             Else
                 Return control
             End If
