@@ -98,6 +98,10 @@ Namespace Asset.Details
           Me._cfg.Refresh()
         End If
 
+        If procResult.Success = False Then
+          Return New CustomMethodError(procResult)
+        End If
+
         Return New CustomMethodSuccess
       End With
     End Function
