@@ -230,8 +230,6 @@ Public Class Configuration
         App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
       End If
 
-      Me.Fields.Tabs.ResumeDrawing()
-
     Catch sde As GALROREN.Common.Structures.ScreenDataException
       Me.SetAbortAndClose(sde, sde.Message, sde.ParameterText, sde.UserErrorMessage)
 
@@ -239,6 +237,8 @@ Public Class Configuration
       Me.SetAbortAndClose(e)
 
     Finally
+      Me.Fields.Tabs.ResumeDrawing()
+
       ' Unlike Initialise, an abort here is reported only when IsNotValidation is also True.
       If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
         My.Forms.MainForm.ScreenCriticalError(Me)
