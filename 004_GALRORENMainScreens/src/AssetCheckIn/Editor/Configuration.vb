@@ -299,7 +299,7 @@ End Sub
 
     Dim nc As Control = CType(Screen.GetNextControl(ctl:=currentControl, [forward]:=isForward), Control)
     If nc IsNot Nothing AndAlso Not nc.TabStop Then
-      Return GetNextControl(currentControl:=nc, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+      Return GetNextControl(currentControl:=nc, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
     End If
     Return nc
   End Function
