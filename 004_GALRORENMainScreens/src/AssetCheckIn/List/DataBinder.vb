@@ -77,7 +77,7 @@ Public Class DataBinder
               If Not UIRows.Any Then
                 Dim errorText As String = row.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
                 ' The rejected entry keeps only the error text from its first "*" onward.
-                RowsRejected.Add($"{Fields.Grid_Columns.AssetCheckInID.ColumnName}: {AuditID}{vbCrLf}{If(errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
+                RowsRejected.Add($"{Fields.Grid_Columns.AssetCheckInID.ColumnName}: {AuditID}{vbCrLf}{If(errorText IsNot Nothing AndAlso errorText.IndexOf("*"c) >= 0, errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
               Else
                 ' The error row's values are copied by position, so its columns must line up one
                 ' for one with this table, including the five status columns added above.
