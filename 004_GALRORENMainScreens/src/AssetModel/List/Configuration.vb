@@ -200,13 +200,13 @@ Namespace AssetModel.List
                     App.MainForm.ExpandFilterPanel(IsContentShowing)
                 End If
 
-                Fields.Tabs.ResumeDrawing()
-
             Catch sde As ScreenDataException
                 SetAbortAndClose(sde, sde.Message, sde.ParameterText, sde.UserErrorMessage)
             Catch ex As Exception
                 SetAbortAndClose(ex)
             Finally
+                Fields.Tabs.ResumeDrawing()
+
                 ' Validation aborts skip this. Otherwise the dirty flag is cleared and grid
                 ' permissions reset before the critical error is reported.
                 If IsAbortAndClose AndAlso IsNotValidation Then
