@@ -67,8 +67,8 @@ Namespace AssetPreCheckIn.Editor
 
         ''' <summary>
         ''' The name box mirrors the chosen client and is cleared when no client is set, so it never
-        ''' shows the name of an earlier client. This handler does not mark the form dirty or
-        ''' refresh permissions.
+        ''' shows the name of an earlier client. This handler does not mark the form dirty, but it
+        ''' does refresh permissions.
         ''' </summary>
         Sub ConsignmentClientID_TextChanged(sender As Object, e As System.EventArgs)
             Try
@@ -78,6 +78,7 @@ Namespace AssetPreCheckIn.Editor
                     Else
                         .ConsignmentClientNameTextBox.Value = Nothing
                     End If
+                    Main_RefreshControlPermissions(UserInteractionType.Changed, Nothing)
                 End With
             Catch ex As GALROREN.Common.Structures.ScreenDataException
                 _cfg.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, , "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\AssetPreCheckIn\AssetPreCheckIn.Editor\BusinessLogic.vb", "ConsignmentClientID_TextChanged")
