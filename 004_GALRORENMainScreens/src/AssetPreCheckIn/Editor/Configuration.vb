@@ -230,8 +230,8 @@ Namespace AssetPreCheckIn.Editor
 
         ''' <summary>
         ''' Skips controls whose TabStop is False, up to limit lookups. With the default of 50, the
-        ''' first call counts as 1 and the 51st returns Nothing. Skipped controls are always walked
-        ''' forward, whatever isForward was.
+        ''' first call counts as 1 and the 51st returns Nothing. Skipped controls are walked in the
+        ''' direction given by isForward.
         ''' </summary>
         Friend Function GetNextControl(ByVal currentControl As Control, ByVal isForward As Boolean, Optional ByVal currentIndex As Integer = 0, Optional ByVal limit As Integer = 50) As Control
             currentIndex += 1
@@ -240,7 +240,7 @@ Namespace AssetPreCheckIn.Editor
             Else
                 Dim ctrl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
                 If ctrl IsNot Nothing AndAlso Not ctrl.TabStop Then
-                    Return GetNextControl(currentControl:=ctrl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+                    Return GetNextControl(currentControl:=ctrl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
                 Else
                     Return ctrl
                 End If
