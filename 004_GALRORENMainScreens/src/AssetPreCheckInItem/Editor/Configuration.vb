@@ -166,7 +166,7 @@ Namespace AssetPreCheckInItem.Editor
             End If
             Dim nextControl As System.Windows.Forms.Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
             If nextControl?.TabStop = False Then
-                Return GetNextControl(nextControl, True, currentIndex, limit)
+                Return GetNextControl(nextControl, isForward, currentIndex, limit)
             Else
                 Return nextControl
             End If
