@@ -203,9 +203,8 @@ Namespace AssetPreCheckInItem_Full.List
 				Select Case buttonName
 
 				Case .Grid_Columns.EditAssetButton.Name
-					' The guard tests the AssetPreCheckInItemID column, while the details screen
-					' is given the row's AssetID column.
-					If row(.Grid_Columns.AssetPreCheckInItemID) Is Nothing = False Then
+					' The guard tests the same AssetID column that the details screen is given.
+					If row(.Grid_Columns.AssetID) Is Nothing = False Then
 						App.MainForm.OpenScreen(GetType(Asset.Details.Configuration), New Asset.Details.SpawnParameters() With {.AssetID = row(_cfg.Fields.Grid_Columns.AssetID)})
 					End If
 
