@@ -238,8 +238,6 @@ Namespace AssetPreCheckInItem_Full.List
                     App.MainForm.ExpandFilterPanel(IsContentShowing)
                 End If
 
-                Fields.Tabs.ResumeDrawing()
-
             Catch ex As Structures.ScreenDataException
                 SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
 
@@ -247,6 +245,8 @@ Namespace AssetPreCheckInItem_Full.List
                 SetAbortAndClose(ex)
 
             Finally
+                Fields.Tabs.ResumeDrawing()
+
                 If IsAbortAndClose AndAlso IsNotValidation Then
                     MainForm.ScreenCriticalError(Me)
                 End If
@@ -301,7 +301,7 @@ Namespace AssetPreCheckInItem_Full.List
 
             Dim ctl As System.Windows.Forms.Control = Screen.GetNextControl(currentControl, isForward)
             If ctl IsNot Nothing AndAlso ctl.TabStop = False Then
-                Return GetNextControl(ctl, True, currentIndex, limit)
+                Return GetNextControl(ctl, isForward, currentIndex, limit)
             End If
 
             Return ctl
