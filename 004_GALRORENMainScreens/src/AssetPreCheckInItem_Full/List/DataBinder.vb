@@ -294,6 +294,7 @@ Namespace AssetPreCheckInItem_Full.List
 			' Set before the filters are reset and their lists are rebound, and cleared again
 			' before the filter button state is worked out below.
 			WinForms.Settings.WFSV.IsSuppressEvents = True
+			Try
 
 			' Filters are reset only on the first load. Later calls keep whatever the user has
 			' selected.
@@ -425,7 +426,9 @@ Namespace AssetPreCheckInItem_Full.List
 				, DAL.Silos.AssetModel_SimpleList.Fields.ASSETMODELNAME _
 				)
 
-			WinForms.Settings.WFSV.IsSuppressEvents = False
+			Finally
+				WinForms.Settings.WFSV.IsSuppressEvents = False
+			End Try
 
 			' Worked out after all lists are bound and any spawn values are set. The filter button
 			' is hidden while the dates are out of range or no filter is chosen.
