@@ -57,8 +57,9 @@ Public Class DataBinder
 							' The row is gone from the reloaded data, so its error can only be
 							' reported in the message below.
 							If gridRow Is Nothing Then
-								Dim xErrorText As String = rowError.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
-								errorRows.Add($"{Fields.Grid_Columns.AssetPreCheckInStatusID.ColumnName}: {xAssetPreCheckInStatusID}{vbNewLine}{If(String.Concat(xErrorText.Substring(xErrorText.IndexOf("*"c)), vbNewLine), "")}")
+								Dim xErrorText As String = If(rowError.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName), "")
+								Dim xStarIndex As Integer = xErrorText.IndexOf("*"c)
+								errorRows.Add($"{Fields.Grid_Columns.AssetPreCheckInStatusID.ColumnName}: {xAssetPreCheckInStatusID}{vbNewLine}{If(xStarIndex >= 0, String.Concat(xErrorText.Substring(xStarIndex), vbNewLine), "")}")
 							Else
 								gridData.Rows(gridData.Rows.IndexOf(gridRow)).ItemArray = rowError.ItemArray
 							End If
