@@ -479,6 +479,7 @@ Namespace AssetServiceItem.Details
             Catch ex As Exception
                 _cfg.SetAbortAndClose(ex)
             Finally
+                WFSV.IsSuppressEvents = False
                 If _cfg.IsAbortAndClose Then
                     MainForm.ScreenCriticalError(_cfg)
                 End If
