@@ -350,7 +350,7 @@ Public Class Configuration
         If tempControl IsNot Nothing Then
             ' Controls that do not take tab focus are skipped by asking again from them.
             If tempControl.TabStop = False Then
-                Return GetNextControl(tempControl, True, currentIndex, limit)
+                Return GetNextControl(tempControl, isForward, currentIndex, limit)
             End If
         End If
         Return tempControl
