@@ -326,7 +326,7 @@ Public Class CustomMethods : Inherits RalnoRo.WinForms.Base.CustomMethods
     With _cfg.Fields
 
       ' "<> True" counts a Nothing IsTestResultDiff as no difference.
-      If .IsTestResultDiff <> True AndAlso .CompositeFailureCodeTextBox.Value Is Nothing Then
+      If If(.IsTestResultDiff, False) <> True AndAlso .CompositeFailureCodeTextBox.Value Is Nothing Then
         Return .CompositeFailureCodeTextBox
 
       ElseIf .IsTestResultDiff = True AndAlso .PreTestResultTextTextBox.Value Is Nothing Then
