@@ -84,6 +84,7 @@ Namespace AssetServiceItem.Editor
 				' Controller do not run. Every return path must set this back to False, as the
 				' abort path below does.
 				WFSV.IsSuppressEvents = True
+				Try
 
 
 				'===============================================================================================================================
@@ -242,6 +243,9 @@ Namespace AssetServiceItem.Editor
 				' edits.
 				WFSV.IsSuppressEvents = False
 				IsDirty = False
+				Finally
+					WFSV.IsSuppressEvents = False
+				End Try
 
 			End With
 
