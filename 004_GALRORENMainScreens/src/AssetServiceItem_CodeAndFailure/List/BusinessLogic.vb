@@ -219,11 +219,11 @@ Namespace AssetServiceItem_CodeAndFailure.List
                        .ServiceContractIDFilterComboBox.SelectedValue = Nothing
                        .ServiceItemTypeIDFilterComboBox.SelectedValue = Nothing
                        .FailureCategoryIDFilterComboBox.SelectedValue = Nothing
+                       .AssetSerialNoFilterTextBox.Value = Nothing
                        ' Unlike the other combos, repair outcome and status reset to fixed
                        ' selections rather than to no selection.
                        .RepairSuccessYNAnswerIDFilterComboBox.SelectedValue = 0
                        .FilterAssetServiceItemStatusIDFilterComboBox.SelectedValue = -2
-                       .AssetSerialNoFilterTextBox.Value = Nothing
                        ' In-stock is set before IsLast and both end checked, so IsLast's handler
                        ' does not clear in-stock.
                        .IsInStockFilterCheckBox.IsChecked = True
