@@ -299,8 +299,6 @@ Namespace AssetServiceItem_CodeAndFailure.List
                     RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(IsContentShowing)
                 End If
 
-                Fields.Tabs.ResumeDrawing()
-
             Catch ex As Common.Structures.ScreenDataException
 
                 SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
@@ -310,6 +308,8 @@ Namespace AssetServiceItem_CodeAndFailure.List
                 SetAbortAndClose(ex)
 
             Finally
+
+                Fields.Tabs.ResumeDrawing()
 
                 ' This must appear in every screen configuration as the last statement of the
                 ' RefreshScreen method.
