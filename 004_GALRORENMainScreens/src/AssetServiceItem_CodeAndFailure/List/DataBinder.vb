@@ -95,7 +95,7 @@ Namespace AssetServiceItem_CodeAndFailure.List
                                 ' Each entry names the missing AssetServiceItemID and the part of
                                 ' its error text from the first asterisk onward. The entries are
                                 ' shown together after the loop.
-                                unfoundErrorRows.Add($"{Fields.Grid_Columns.AssetServiceItemID.ColumnName}: {match_AssetServiceItemID}{vbNewLine}{If(rowErrorText.Substring(rowErrorText.IndexOf("*"c)) & vbNewLine, "")}")
+                                unfoundErrorRows.Add($"{Fields.Grid_Columns.AssetServiceItemID.ColumnName}: {match_AssetServiceItemID}{vbNewLine}{If(rowErrorText IsNot Nothing AndAlso rowErrorText.IndexOf("*"c) >= 0, rowErrorText.Substring(rowErrorText.IndexOf("*"c)) & vbNewLine, "")}")
                             Else
                                 ' ItemArray assigns values by position, so ErrorData must have the
                                 ' same column order as df, including the five status columns added
@@ -187,6 +187,7 @@ Namespace AssetServiceItem_CodeAndFailure.List
             ' Events are suppressed while filters are reset and repopulated, so value changes made
             ' here do not fire change handlers.
             WFSV.IsSuppressEvents = True
+            Try
 
             '------------------------------------------------------------------------
             ' Reset selected values
@@ -317,7 +318,9 @@ Namespace AssetServiceItem_CodeAndFailure.List
                 f.FailureCategoryIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.AllowedToView
             End If
 
+            Finally
             WFSV.IsSuppressEvents = False
+            End Try
 
             ' This is evaluated after events are re-enabled, so the filter button reflects the
             ' final filter values.
