@@ -382,7 +382,12 @@ Public Class DataBinder
       '----------------------------------------------------
       ' Load Screen Data
       '----------------------------------------------------
-      LoadScreenData()
+      Try
+        LoadScreenData()
+      Catch
+        WFSV.IsSuppressEvents = False
+        Throw
+      End Try
 
       ' The suppress flag is restored before leaving early, so events are not left off for the
       ' rest of the application.
