@@ -43,7 +43,12 @@ Namespace AssetServiceItem_Notes.Editor
 					.NotesTextBox.Value = Nothing
 					.AssetServiceItemID = _cfg.SpawnParameters.AssetServiceItemID
 				End If
-				LoadScreenData()
+				Try
+					LoadScreenData()
+				Catch
+					WFSV.IsSuppressEvents = False
+					Throw
+				End Try
 				' Event suppression is lifted on this early exit too, otherwise events would stay
 				' muted after an abort.
 				If _cfg.IsAbortAndClose Then
