@@ -101,7 +101,7 @@ Public Class DataBinder
                                 rowsWithNoSource.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.AssetStatusID.ColumnName,
                                                               fldForThisRow_AssetStatusID,
                                                               vbLf,
-                                                              If(errorText.Substring(errorText.IndexOf("*"c)) & vbLf, "")))
+                                                              If(errorText IsNot Nothing AndAlso errorText.IndexOf("*"c) >= 0, errorText.Substring(errorText.IndexOf("*"c)) & vbLf, "")))
                             Else
                                 'Match
                                 'Restore the row to its previous (error) state by copying from the ErrorData table
