@@ -226,12 +226,12 @@ Namespace AssetStorage_Report.Details
                     App.MainForm.ExpandFilterPanel(IsContentShowing)
                 End If
 
-                Fields.Tabs.ResumeDrawing()
             Catch se As ScreenDataException
                 SetAbortAndClose(se, se.Message, se.ParameterText, se.UserErrorMessage, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\AssetStorage_Report\AssetStorage_Report.Details\Configuration.vb", System.Reflection.MethodBase.GetCurrentMethod.Name)
             Catch ex As Exception
                 SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\AssetStorage_Report\AssetStorage_Report.Details\Configuration.vb", System.Reflection.MethodBase.GetCurrentMethod.Name)
             Finally
+                Fields.Tabs.ResumeDrawing()
                 ' The critical error is raised only when IsNotValidation is also true.
                 If IsAbortAndClose AndAlso IsNotValidation Then MainForm.ScreenCriticalError(Me)
             End Try
@@ -279,7 +279,7 @@ Namespace AssetStorage_Report.Details
             Else
                 Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
                 If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
-                    Return GetNextControl(nextControl, True, currentIndex, limit)
+                    Return GetNextControl(nextControl, isForward, currentIndex, limit)
                 Else
                     Return nextControl
                 End If
