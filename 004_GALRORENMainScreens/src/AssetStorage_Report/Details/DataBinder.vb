@@ -218,6 +218,7 @@ Namespace AssetStorage_Report.Details
 				' Suppresses change events while the filters are reset and their lists reloaded,
 				' so handlers do not react to each intermediate value.
 				WFSV.IsSuppressEvents = True
+				Try
 				' Filters are blanked only on first load. Later calls keep the user's current
 				' selection while the lists are reloaded.
 				If Not _cfg.IsInitialised Then
@@ -243,7 +244,9 @@ Namespace AssetStorage_Report.Details
 
 				' Events are turned back on before the validity check, which reads the newly
 				' loaded values.
+				Finally
 				WFSV.IsSuppressEvents = False
+				End Try
 				' The filter button stays hidden until the required filters are set, so a report
 				' cannot be run without them.
 				If _cfg.DataBinder.Filters_IsValid Then
