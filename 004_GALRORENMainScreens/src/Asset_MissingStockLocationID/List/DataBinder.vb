@@ -127,9 +127,10 @@ Namespace Asset_MissingStockLocationID.List
     Public Sub RefreshMainFilters()
       Dim screenFields As Fields = _cfg.Fields
 
-      ' Events stay suppressed while defaults and lists are assigned. The flag is cleared only
-      ' near the end of this method.
+      ' Events stay suppressed while defaults and lists are assigned. The flag is cleared near the
+      ' end of this method, also when a list fails to load.
       WFSV.IsSuppressEvents = True
+      Try
 
       ' On first load only, every filter is reset. Later refreshes keep what the user selected.
       If _cfg.IsInitialised = False Then
@@ -247,7 +248,9 @@ Namespace Asset_MissingStockLocationID.List
         screenFields.ModelGroupIDFilterComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.View
       End If
 
+      Finally
       WFSV.IsSuppressEvents = False
+      End Try
 
       ' The filter button is hidden while the dates are out of range or no filter is chosen.
       If _cfg.DataBinder.Filters_IsValid() Then
