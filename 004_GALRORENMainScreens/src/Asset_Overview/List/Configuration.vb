@@ -193,13 +193,13 @@ Public Class Configuration
             Else
                 App.MainForm.ExpandFilterPanel(IsContentShowing)
             End If
-            Me.Fields.Tabs.ResumeDrawing()
 
         Catch ex As Common.Structures.ScreenDataException
             SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex2 As System.Exception
             SetAbortAndClose(ex2)
         Finally
+            Me.Fields.Tabs.ResumeDrawing()
             ' The critical error is raised only when IsNotValidation also holds.
             If IsAbortAndClose AndAlso IsNotValidation Then MainForm.ScreenCriticalError(Me)
         End Try
@@ -249,7 +249,7 @@ Public Class Configuration
         If currentIndex > limit Then Return Nothing
         Dim c As System.Windows.Forms.Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
         If (c IsNot Nothing) AndAlso (Not c.TabStop) Then
-            Return GetNextControl(c, True, currentIndex, limit)
+            Return GetNextControl(c, isForward, currentIndex, limit)
         Else
             Return c
         End If
