@@ -79,7 +79,7 @@ Namespace Asset_Overview.List
                                 Dim ErrorText = CType(row, DataRow).Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
                                 ' Each missing row is listed as "AssetID: <id>" followed by the
                                 ' part of its error text from the first "*" onward.
-                                displayedRowErrors.Add($"{Fields.Grid_Columns.AssetID.ColumnName}: {AssetID}{vbNewLine}{If(ErrorText.Substring(ErrorText.IndexOf("*"c)) & vbNewLine, "")}")
+                                displayedRowErrors.Add($"{Fields.Grid_Columns.AssetID.ColumnName}: {AssetID}{vbNewLine}{If(ErrorText IsNot Nothing AndAlso ErrorText.IndexOf("*"c) >= 0, ErrorText.Substring(ErrorText.IndexOf("*"c)) & vbNewLine, "")}")
                             Else
                                 ' Overwrites the fetched row with the rejected values so the user
                                 ' sees their edit and its error rather than the database state.
