@@ -96,7 +96,12 @@ Namespace Asset_Query.Editor
             ' Must run before any field is read, because every read below comes from
             ' SCREENDATA.CacheItem. With no AssetID, CacheItem becomes Nothing, and the AssetID
             ' guards below keep it from being read.
-            LoadScreenData()
+            Try
+                LoadScreenData()
+            Catch
+                WFSV.IsSuppressEvents = False
+                Throw
+            End Try
             ' Events are re-enabled before returning, otherwise the screen would stay with events
             ' suppressed. The field values are then left as they were after loading.
             If _cfg.IsAbortAndClose Then
