@@ -35,8 +35,8 @@ Namespace Asset_StocktakeSimple.Selector
 						' passed through the search handler, which drops the asset if the text
 						' changed.
 						If .AssetID.HasValue AndAlso Not _cfg.IsInitialised Then
+							.Grid.SelectRow(.AssetID.Value)
 							If .Grid.CurrentRow IsNot Nothing Then
-								.Grid.SelectRow(.AssetID.Value)
 								.SearchTextBox.Value = .Grid.CurrentRow.Value(Fields.Grid_Columns.AssetSerialNo)
 							Else
 								.SearchTextBox.Value = Nothing
