@@ -206,7 +206,7 @@ Namespace Asset_TypeUpdate.Editor
 			Else
 				Dim result As Control = Screen.GetNextControl(currentControl, isForward)
 				If result IsNot Nothing AndAlso Not result.TabStop Then
-					result = GetNextControl(result, True, currentIndex, limit)
+					result = GetNextControl(result, isForward, currentIndex, limit)
 				End If
 				GetNextControl = result
 			End If
