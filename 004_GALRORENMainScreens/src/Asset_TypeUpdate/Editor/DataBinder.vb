@@ -39,6 +39,7 @@ Namespace Asset_TypeUpdate.Editor
 
 			With _cfg.Fields
 				WFSV.IsSuppressEvents = True
+				Try
 				' Only the first load clears all fields and takes AssetID from the spawn
 				' parameters. Later refreshes reuse the current AssetID.
 				If Not _cfg.IsInitialised Then
@@ -71,6 +72,9 @@ Namespace Asset_TypeUpdate.Editor
 				If .AssetID Is Nothing AndAlso Not .NewAssetTypeIDComboBox.SelectedValue Is Nothing Then .NewAssetTypeName = DirectCast(APSV.DataLayer.AssetType.Get(.NewAssetTypeIDComboBox.SelectedValue), GALROREN.Common.DAL.Framework.CacheItem).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.AssetType.Fields.ASSETTYPENAME, True)
 				WFSV.IsSuppressEvents = False
 				IsDirty = False
+				Finally
+					WFSV.IsSuppressEvents = False
+				End Try
 			End With
 		End Sub
 		Public Sub SetControlInitialValues()
