@@ -37,7 +37,7 @@ Partial Public Class DataBinder
               ' has the key, the row was deleted or changed elsewhere, and its error is listed for
               ' the message instead of shown.
               If rowKey.HasValue = True Then
-                Dim newErrorRows = From row1 As DataRow In da.Rows Where CInt(row1(Fields.ContactGrid_Columns.ContactID.ColumnName)) = CInt(rowKey) Select row1
+                Dim newErrorRows = From row1 As DataRow In da.Rows Where Not IsDBNull(row1(Fields.ContactGrid_Columns.ContactID.ColumnName)) AndAlso CInt(row1(Fields.ContactGrid_Columns.ContactID.ColumnName)) = CInt(rowKey) Select row1
                 If newErrorRows.Any = False Then
                   Dim errorText As String = row.Field(Of String)(Fields.ContactGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                   rowList.Add($"{Fields.ContactGrid_Columns.ContactID.ColumnName}: {rowKey}{vbCrLf}{If(String.Concat(errorText.Substring(errorText.IndexOf("*"c)), vbCrLf), "")}")
@@ -120,7 +120,7 @@ Partial Public Class DataBinder
             For Each errRow As DataRow In .ClientInvoiceLineTypeGrid.ErrorData.Rows
               Dim rowKey As Int32? = errRow.Field(Of Int32?)(Fields.ClientInvoiceLineTypeGrid_Columns.InvoiceLineTypeID.ColumnName)
               If rowKey.HasValue = True Then
-                Dim newErrorRows = From row1 As DataRow In da.Rows Where CInt(row1(Fields.ClientInvoiceLineTypeGrid_Columns.InvoiceLineTypeID.ColumnName)) = CInt(rowKey) Select row1
+                Dim newErrorRows = From row1 As DataRow In da.Rows Where Not IsDBNull(row1(Fields.ClientInvoiceLineTypeGrid_Columns.InvoiceLineTypeID.ColumnName)) AndAlso CInt(row1(Fields.ClientInvoiceLineTypeGrid_Columns.InvoiceLineTypeID.ColumnName)) = CInt(rowKey) Select row1
                 If newErrorRows.Any = False Then
                   Dim errorText As String = errRow.Field(Of String)(Fields.ClientInvoiceLineTypeGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                   rowList.Add($"{Fields.ClientInvoiceLineTypeGrid_Columns.InvoiceLineTypeID.ColumnName}: {rowKey}{vbCrLf}{If(String.Concat(errorText.Substring(errorText.IndexOf("*"c)), vbCrLf), "")}")
@@ -188,7 +188,7 @@ Partial Public Class DataBinder
             For Each errRow As DataRow In .ClientInvoiceGroupGrid.ErrorData.Rows
               Dim rowKey As Int32? = errRow.Field(Of Int32?)(Fields.ClientInvoiceGroupGrid_Columns.ClientInvoiceGroupID.ColumnName)
               If rowKey.HasValue = True Then
-                Dim newErrorRows = From row1 As DataRow In da.Rows Where CInt(row1(Fields.ClientInvoiceGroupGrid_Columns.ClientInvoiceGroupID.ColumnName)) = CInt(rowKey) Select row1
+                Dim newErrorRows = From row1 As DataRow In da.Rows Where Not IsDBNull(row1(Fields.ClientInvoiceGroupGrid_Columns.ClientInvoiceGroupID.ColumnName)) AndAlso CInt(row1(Fields.ClientInvoiceGroupGrid_Columns.ClientInvoiceGroupID.ColumnName)) = CInt(rowKey) Select row1
                 If newErrorRows.Any = False Then
                   Dim errorText As String = errRow.Field(Of String)(Fields.ClientInvoiceGroupGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                   rowList.Add($"{Fields.ClientInvoiceGroupGrid_Columns.ClientInvoiceGroupID.ColumnName}: {rowKey}{vbCrLf}{If(String.Concat(errorText.Substring(errorText.IndexOf("*"c)), vbCrLf), "")}")
