@@ -81,7 +81,7 @@ Partial Public Class DataBinder
                         If clientAssetModelID.HasValue Then
 
                             ' update grid row with error
-                            Dim r = data.Rows.Cast(Of DataRow)().Where(Function(d) CStr(d(Fields.ClientAssetModelGrid_Columns.ClientAssetModelID.ColumnName)) = clientAssetModelID).Select(Function(rw) rw)
+                            Dim r = data.Rows.Cast(Of DataRow)().Where(Function(d) Not IsDBNull(d(Fields.ClientAssetModelGrid_Columns.ClientAssetModelID.ColumnName)) AndAlso CStr(d(Fields.ClientAssetModelGrid_Columns.ClientAssetModelID.ColumnName)) = clientAssetModelID).Select(Function(rw) rw)
                             ' Only the first fetched row with a matching ID receives the error
                             ' values.
                             If r.Any() Then
@@ -242,7 +242,7 @@ Partial Public Class DataBinder
                         If clientBadgeLabelID.HasValue Then
 
                             ' update grid row with error
-                            Dim r = data.Rows.Cast(Of DataRow)().Where(Function(d) CStr(d(Fields.ClientBadgeLabelGrid_Columns.ClientBadgeLabelID.ColumnName)) = clientBadgeLabelID).Select(Function(rw) rw)
+                            Dim r = data.Rows.Cast(Of DataRow)().Where(Function(d) Not IsDBNull(d(Fields.ClientBadgeLabelGrid_Columns.ClientBadgeLabelID.ColumnName)) AndAlso CStr(d(Fields.ClientBadgeLabelGrid_Columns.ClientBadgeLabelID.ColumnName)) = clientBadgeLabelID).Select(Function(rw) rw)
                             If r.Any() Then
 
                                 ' merge the error data with the data
@@ -390,7 +390,7 @@ Partial Public Class DataBinder
                         If clientAssetTypeID.HasValue Then
 
                             ' update grid row with error
-                            Dim r = data.Rows.Cast(Of DataRow)().Where(Function(d) CStr(d(Fields.ClientAssetTypeGrid_Columns.ClientAssetTypeID.ColumnName)) = clientAssetTypeID).Select(Function(rw) rw)
+                            Dim r = data.Rows.Cast(Of DataRow)().Where(Function(d) Not IsDBNull(d(Fields.ClientAssetTypeGrid_Columns.ClientAssetTypeID.ColumnName)) AndAlso CStr(d(Fields.ClientAssetTypeGrid_Columns.ClientAssetTypeID.ColumnName)) = clientAssetTypeID).Select(Function(rw) rw)
                             If r.Any() Then
 
                                 ' merge the error data with the data
