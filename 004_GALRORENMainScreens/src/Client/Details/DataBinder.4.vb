@@ -86,7 +86,7 @@ Partial Public Class DataBinder
 								Dim errorMessage As String = dr.Field(Of String)(Fields.ModelGroup_ForeignAssetGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
 								' Lists the ID and the error text from its first '*' onward. For
 								' "Save failed *Name required" this gives "*Name required".
-								itemErrors.Add(String.Format("{0}: {1}{2}{3}", Fields.ModelGroup_ForeignAssetGrid_Columns.ModelGroupID.ColumnName, modelGroupID, ControlChars.NewLine, If(errorMessage.Substring(errorMessage.IndexOf("*"c)) & ControlChars.NewLine, "")))
+								itemErrors.Add(String.Format("{0}: {1}{2}{3}", Fields.ModelGroup_ForeignAssetGrid_Columns.ModelGroupID.ColumnName, modelGroupID, ControlChars.NewLine, If(errorMessage IsNot Nothing AndAlso errorMessage.IndexOf("*"c) >= 0, errorMessage.Substring(errorMessage.IndexOf("*"c)) & ControlChars.NewLine, "")))
 							End If
 						Else
 							'Items that do not have a Business ID (e.g. A.K.A. new Items) are placed at the top
@@ -212,7 +212,7 @@ Partial Public Class DataBinder
 								dt.Rows(dt.Rows.IndexOf(foundRowsGrid(0))).ItemArray = dr.ItemArray
 							Else
 								Dim errorMessage As String = dr.Field(Of String)(Fields.ModelGroupItem_ForeignAssetGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
-								itemErrors.Add(String.Format("{0}: {1}{2}{3}", Fields.ModelGroupItem_ForeignAssetGrid_Columns.ModelGroupItemID.ColumnName, modelGroupItemID, ControlChars.NewLine, If(errorMessage.Substring(errorMessage.IndexOf("*"c)) & ControlChars.NewLine, "")))
+								itemErrors.Add(String.Format("{0}: {1}{2}{3}", Fields.ModelGroupItem_ForeignAssetGrid_Columns.ModelGroupItemID.ColumnName, modelGroupItemID, ControlChars.NewLine, If(errorMessage IsNot Nothing AndAlso errorMessage.IndexOf("*"c) >= 0, errorMessage.Substring(errorMessage.IndexOf("*"c)) & ControlChars.NewLine, "")))
 							End If
 						Else
 							'Items that do not have a Business ID (e.g. A.K.A. new Items) are placed at the top
@@ -323,7 +323,7 @@ Partial Public Class DataBinder
 								dt.Rows(dt.Rows.IndexOf(foundRowsGrid(0))).ItemArray = dr.ItemArray
 							Else
 								Dim errorMessage As String = dr.Field(Of String)(Fields.ModelGroup_RepatAssetGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
-								itemErrors.Add(String.Format("{0}: {1}{2}{3}", Fields.ModelGroup_RepatAssetGrid_Columns.ModelGroupID.ColumnName, modelGroupID, ControlChars.NewLine, If(errorMessage.Substring(errorMessage.IndexOf("*"c)) & ControlChars.NewLine, "")))
+								itemErrors.Add(String.Format("{0}: {1}{2}{3}", Fields.ModelGroup_RepatAssetGrid_Columns.ModelGroupID.ColumnName, modelGroupID, ControlChars.NewLine, If(errorMessage IsNot Nothing AndAlso errorMessage.IndexOf("*"c) >= 0, errorMessage.Substring(errorMessage.IndexOf("*"c)) & ControlChars.NewLine, "")))
 							End If
 						Else
 							'Items that do not have a Business ID (e.g. A.K.A. new Items) are placed at the top
