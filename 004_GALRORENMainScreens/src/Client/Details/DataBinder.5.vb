@@ -60,14 +60,14 @@ Partial Public Class DataBinder
             Dim rowid As Integer? = row.Field(Of Int32?)(Fields.ModelGroupItem_RepatAssetGrid_Columns.ModelGroupItemID.ColumnName)
             If rowid IsNot Nothing Then
               Dim query = From r In dt.Rows.Cast(Of DataRow)()
-                          Where CInt(r.Field(Of Int32?)(Fields.ModelGroupItem_RepatAssetGrid_Columns.ModelGroupItemID.ColumnName)) = rowid
+                          Where Nullable.Equals(r.Field(Of Int32?)(Fields.ModelGroupItem_RepatAssetGrid_Columns.ModelGroupItemID.ColumnName), rowid)
                           Select r
               ' The row is no longer in the loaded data, for example because another user deleted
               ' it. Its errors are listed in a message instead of on the grid.
               If Not query.Any Then
                 Dim errors As String = row.Field(Of String)(Fields.ModelGroupItem_RepatAssetGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                 'Record the fact that this row could not be displayed, and then move on to the next row.
-                badRows.Add($"{Fields.ModelGroupItem_RepatAssetGrid_Columns.ModelGroupItemID.ColumnName}: {rowid}{vbNewLine}{If(errors.Substring(errors.IndexOf("*"c)) & vbNewLine, "")}")
+                badRows.Add($"{Fields.ModelGroupItem_RepatAssetGrid_Columns.ModelGroupItemID.ColumnName}: {rowid}{vbNewLine}{If(errors IsNot Nothing AndAlso errors.IndexOf("*"c) >= 0, errors.Substring(errors.IndexOf("*"c)) & vbNewLine, "")}")
               Else
                 ' The existing row is replaced whole by the error row. The user's unsaved values
                 ' and error flags win over what was just loaded.
