@@ -68,7 +68,7 @@ Public Partial Class DataBinder
 
                 ' Deleted rows are sent with their id only, and the other columns are not passed.
                 ' The save pass below skips these rows, so each row gets at most one call.
-                For Each deletedRow As DataRow In .ModelGroup_ForeignAssetGrid.Data.AsEnumerable().Where(Function(row) CBool(row.Field(Of Boolean?)(Fields.ModelGroup_ForeignAssetGrid_Columns.COLUMN_ISDELETED.ColumnName))).Select(Function(row) row)
+                For Each deletedRow As DataRow In .ModelGroup_ForeignAssetGrid.Data.AsEnumerable().Where(Function(row) row.Field(Of Boolean?)(Fields.ModelGroup_ForeignAssetGrid_Columns.COLUMN_ISDELETED.ColumnName).GetValueOrDefault()).Select(Function(row) row)
                     Dim result As ProcResult
                     result = DataLayer.ModelGroup.Delete(
                         deletedRow.Field(Of Integer?)(DAL.Silos.ModelGroup.Fields.MODELGROUPID), Nothing)
@@ -130,7 +130,7 @@ Public Partial Class DataBinder
                 .ModelGroupItem_ForeignAssetGrid.ResetCounts()
 
                 ' Only the item id is passed to Delete. The model group it belongs to is not sent.
-                For Each deletedRow As DataRow In .ModelGroupItem_ForeignAssetGrid.Data.AsEnumerable().Where(Function(row) CBool(row.Field(Of Boolean?)(Fields.ModelGroupItem_ForeignAssetGrid_Columns.COLUMN_ISDELETED.ColumnName))).Select(Function(row) row)
+                For Each deletedRow As DataRow In .ModelGroupItem_ForeignAssetGrid.Data.AsEnumerable().Where(Function(row) row.Field(Of Boolean?)(Fields.ModelGroupItem_ForeignAssetGrid_Columns.COLUMN_ISDELETED.ColumnName).GetValueOrDefault()).Select(Function(row) row)
                     Dim result As ProcResult
                     result = DataLayer.ModelGroupItem.Delete(
                         deletedRow.Field(Of Integer?)(DAL.Silos.ModelGroupItem.Fields.MODELGROUPITEMID), Nothing)
