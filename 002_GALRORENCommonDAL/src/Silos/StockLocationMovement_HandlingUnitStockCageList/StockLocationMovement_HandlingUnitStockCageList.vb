@@ -113,7 +113,8 @@ Public Class API
           ' IsMaxRows.
           If result.MaxRows IsNot Nothing AndAlso rowcount > CInt(result.MaxRows) Then
             result.IsMaxRows = True
-            Table = Table.AsEnumerable().Take(CInt(result.MaxRows)).CopyToDataTable()
+            Dim keptRows As List(Of DataRow) = Table.AsEnumerable().Take(CInt(result.MaxRows)).ToList()
+            Table = If(keptRows.Count > 0, keptRows.CopyToDataTable(), Table.Clone())
           End If
 
           result.MasterData = Table

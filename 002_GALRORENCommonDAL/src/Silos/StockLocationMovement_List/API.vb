@@ -203,7 +203,7 @@ Public Class API
 					dt.EndLoadData()
 
 					'dropping excess rows
-					If dt.Rows.Count > returnData.MaxRows Then
+					If returnData.MaxRows > 0 AndAlso dt.Rows.Count > returnData.MaxRows Then
 						' Example: MaxRows 500 and 620 rows returned keeps the first 500 and flags
 						' the item, so later searches reuse it only with identical parameters.
 						returnData.IsMaxRows = True
