@@ -229,6 +229,32 @@ Public Class WinFormsTests
     End Sub
 
     <Fact>
+    Public Sub FullNumericBoxLetsACtrlShortcutThrough()
+        ' A box filled to its MaxLength (a layer count) still takes Ctrl+C; only unmodified typing is kept out.
+        Dim box As New RalnoRo.WinForms.Controls.TextBoxes.MaskedNumericTextBox(Of Integer) With {.MaxLength = 4, .FormatString = "n0"}
+        Dim inner = box.Controls.Cast(Of System.Windows.Forms.Control)().Single().Controls.OfType(Of System.Windows.Forms.TextBox)().Single()
+        inner.Text = "1234"
+        Dim copy As New System.Windows.Forms.KeyEventArgs(System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.C)
+        GetType(System.Windows.Forms.Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(inner, {copy})
+        Assert.False(copy.SuppressKeyPress)
+    End Sub
+
+    <Fact>
+    Public Sub DatePickedOnAMonthFirstMachineKeepsItsDayAndMonth()
+        ' A date-only picker where the culture puts the month first: the 25th of April at 10:30 stays
+        ' that day, its time dropped.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Try
+            Dim picker As New RalnoRo.WinForms.Controls.DateTimePickers.DatePicker
+            picker.Value = New Date(2024, 4, 25, 10, 30, 0)
+            Assert.Equal(New Date(2024, 4, 25), picker.Value.Value)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Configuration_KeepsFirstAbortReasonUntilCleared()
         Dim configuration As New TestConfiguration
         configuration.SetAbortAndClose(New InvalidOperationException("first"), Nothing, "id=1", "Could not load")
