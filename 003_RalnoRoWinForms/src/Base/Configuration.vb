@@ -97,6 +97,8 @@ Namespace Base
                                     Optional ByVal userErrorMessage As String = Nothing, Optional ByVal debugInfo As String = Nothing,
                                     Optional ByVal fileName As String = Nothing, Optional ByVal NAME_OF_METHOD As String = Nothing)
             If IsAbortAndClose Then Exit Sub
+            ' The flag is the whole program's; a screen that aborts mid-load never reaches its own reset.
+            Settings.WFSV.IsSuppressEvents = False
 
             IsAborted = True
             IsAbortAndClose = True
