@@ -646,6 +646,30 @@ Public Class AssetFlowScreensTests
     Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "the failure category editor to close")
   End Sub
 
+  ''' <summary>A step's failure category opened from Service Contract Details after it is gone closes with its error;
+  ''' the program's change events fire again afterwards (they are not left suppressed).</summary>
+  <Fact>
+  Public Sub FailureCategoryThatIsGoneClosesAndLeavesChangeEventsOn()
+    Dim gone = CInt(Scalar(_db, "SELECT coalesce(max(ServiceItemFailureCategoryID), 0) + 1000 FROM dbo.ServiceItemFailureCategory"))
+    Dim done As New Threading.ManualResetEventSlim()
+    _form.BeginInvoke(New Action(Sub()
+                                   RalnoRo.WinForms.Base.App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.ServiceItemFailureCategory.Editor.Configuration),
+                                     New GALROREN.Main.Screens.ServiceItemFailureCategory.Editor.SpawnParameters With {.ServiceItemFailureCategoryID = gone})
+                                   done.Set()
+                                 End Sub))
+    While Not done.Wait(200)
+      Ui.OnUI(_form, Function()
+                       For Each box In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                         box.Close()
+                       Next
+                       Return True
+                     End Function)
+    End While
+    Dim isSuppressed = RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents
+    RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+    Assert.False(isSuppressed)
+  End Sub
+
   ''' <summary>Service Contract Req Details, opened from its summary with a client and asset type, enables its
   ''' drop-down of that client's contracts of the type; a row ticked with no contract chosen locks it, its Save fails,
   ''' and after Cancel the drop-down is enabled again; with a contract chosen a row takes the tick and Save assigns it.</summary>
