@@ -213,6 +213,56 @@ Public Class ClientModelGroupScreenTests
     _form = window.Form
   End Sub
 
+  ''' <summary>Client Details' Invoice Groups reloaded after a save in which a new group (no ID yet, at the top) and then
+  ''' a saved group failed: both rows are shown again, the new one at the top, and the screen stays open.</summary>
+  <Fact>
+  Public Sub InvoiceGroupsReloadedAfterANewAndASavedGroupFailedShowBoth()
+    Dim dal = OpenDal(_db)
+    Dim clientId = NewClient(_db, "Failed groups")
+    Assert.True(dal.ClientInvoiceGroup.Save(clientId, Nothing, "North", Nothing, True).Success)
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.Client.Details.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.Client.Details.Configuration),
+                           New GALROREN.Main.Screens.Client.Details.SpawnParameters With {.ClientID = clientId}, False))
+    Dim cfg = Ui.OnUI(_form, Function() CType(CType(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow).Configuration, GALROREN.Main.Screens.Client.Details.Configuration))
+    Dim grid = fields.ClientInvoiceGroupGrid
+    Ui.OnUI(_form, Function()
+                     fields.Tabs.SelectTab("ClientInvoiceGroup")
+                     Return True
+                   End Function)
+    Ui.WaitUntil(Function() Ui.OnUI(Of Boolean)(_form, Function() grid.Data IsNot Nothing AndAlso grid.Data.Rows.Count = 1), "the client's invoice group")
+
+    ' The failed rows as the grid's save keeps them (a copy of each, in the grid's order, with its error).
+    Dim done As New Threading.ManualResetEventSlim()
+    Dim isAborted As Boolean
+    _form.BeginInvoke(New Action(Sub()
+                                   Dim failed = grid.Data.Clone()
+                                   Dim added = failed.NewRow()
+                                   added("CLIENTID") = clientId
+                                   added("CLIENTINVOICEGROUPNAME") = "South"
+                                   failed.Rows.Add(added)
+                                   failed.ImportRow(grid.Data.Rows(0))
+                                   For Each row As DataRow In failed.Rows
+                                     row("COLUMN_HASCHANGED") = True
+                                     row("COLUMN_ERRORFLAG") = True
+                                     row("COLUMN_ERRORTEXT") = "The save could not be completed:" & vbCrLf & vbCrLf & "* 'usp_SaveClientInvoiceGroup' failed to execute"
+                                   Next
+                                   grid.ErrorData = failed
+                                   Call New GALROREN.Main.Screens.Client.Details.DataBinder(cfg).Refresh_ClientInvoiceGroupGrid()
+                                   isAborted = cfg.IsAbortAndClose
+                                   done.Set()
+                                 End Sub))
+    While Not done.Wait(200)
+      Ui.OnUI(_form, Function()
+                       For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                         box.Close()
+                       Next
+                       Return True
+                     End Function)
+    End While
+    Assert.False(isAborted)
+    Assert.Equal({"South", "North"}, Ui.OnUI(_form, Function() grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)("CLIENTINVOICEGROUPNAME")).ToArray()))
+  End Sub
+
   ''' <summary>Client Details' Model Group Item Repat Asset (an owner's tab): a row's Model Group drop-down and the tab's
   ''' Model Group filter offer the client's repat groups of its asset type, not its foreign ones; its Model Group Repat Asset
   ''' tab's Is Default takes no tick (no save stores it), while the group's name and Is Active take edits.</summary>
