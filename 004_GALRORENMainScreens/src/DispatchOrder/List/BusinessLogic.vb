@@ -390,9 +390,9 @@ Namespace DispatchOrder.List
                 ' values, not the ones saved when the super filter was switched on.
                 ResetSuperFilterValues()
 
-                .FilterDispatchOrderStatusIDFilterComboBox.SelectedValue = -1
-
                 .DispatchOrderNoFilterTextBox.Value = Nothing
+
+                .FilterDispatchOrderStatusIDFilterComboBox.SelectedValue = -1
                 .DispatchOrderPriorityIDFilterComboBox.SelectedValue = Nothing
                 .DispatchOrderTypeIDFilterComboBox.SelectedValue = Nothing
                 .IsSpecifiedSerialNoFilterCheckBox.IsChecked = False
