@@ -467,7 +467,7 @@ Public Class HiddenTabTests
 
 End Class
 
-''' <summary>Asset Destruction (Dispatch menu), Certificate of Destruction, Dispatch Approval and Add Dispatch Pallets to Dispatch Load in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
+''' <summary>Asset Destruction (Dispatch menu), Certificate of Destruction, Dispatch Approval, Add Dispatch Pallets to Dispatch Load and the Dispatch Orders list in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
 <Collection("database")>
 Public Class AssetDestructionScreenTests
   Implements IClassFixture(Of LoggedInWindow)
@@ -498,6 +498,20 @@ Public Class AssetDestructionScreenTests
                                           Return CType(fields.AddSalesOrderLine_DestructionButton.ButtonControl, System.Windows.Forms.Control).Enabled
                                         End Function)
     Assert.True(destroyEnabled)
+  End Sub
+
+  ''' <summary>Clear Filter after a search by Dispatch Order No (the super filter) sets the status back to All Open (-1).</summary>
+  <Fact>
+  Public Sub ClearFilterAfterAnOrderNoSearchLeavesTheStatusAllOpen()
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.DispatchOrder.List.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.DispatchOrder.List.Configuration), New GALROREN.Main.Screens.DispatchOrder.List.SpawnParameters, False))
+
+    Dim status = Ui.OnUI(_form, Function()
+                                  fields.DispatchOrderNoFilterTextBox.Value = 1
+                                  fields.FilterPanelClearButton.ButtonControl.PerformClick()
+                                  Return fields.FilterDispatchOrderStatusIDFilterComboBox.SelectedValue
+                                End Function)
+    Assert.Equal(New Integer?(-1), status)
   End Sub
 
   ''' <summary>
