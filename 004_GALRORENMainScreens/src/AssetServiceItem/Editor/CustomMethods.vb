@@ -279,9 +279,9 @@ Public Class CustomMethods : Inherits RalnoRo.WinForms.Base.CustomMethods
 
     With _cfg.Fields
 
-      ' The save runs only when the save button's permission type is NotApplicable; otherwise the
-      ' screen still refreshes.
-      If isNotSave = False AndAlso .MainSaveButton.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.NotApplicable Then
+      ' The save runs only when the save button itself may save (Write, as MainSaveButton_Click asks);
+      ' otherwise the screen still refreshes.
+      If isNotSave = False AndAlso .MainSaveButton.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Write Then
 
         Dim isProcessed As Boolean? = (.IsCriticalFail AndAlso .SubsequentProcessedItemCount > 0)
 
