@@ -658,12 +658,7 @@ Public Class AssetFlowScreensTests
                                    done.Set()
                                  End Sub))
     While Not done.Wait(200)
-      Ui.OnUI(_form, Function()
-                       For Each box In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
-                         box.Close()
-                       Next
-                       Return True
-                     End Function)
+      Ui.CloseMessageBoxes(_form)
     End While
     Dim isSuppressed = RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents
     RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
@@ -695,12 +690,7 @@ Public Class AssetFlowScreensTests
     For Each button In {fields.GridSaveButton, fields.GridCancelButton}
       _form.BeginInvoke(New Action(Sub() button.ButtonControl.PerformClick()))
       Threading.Thread.Sleep(1500)
-      Ui.OnUI(_form, Function()
-                       For Each box In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
-                         box.Close()
-                       Next
-                       Return True
-                     End Function)
+      Ui.CloseMessageBoxes(_form)
     Next
     Assert.Equal(DBNull.Value, Scalar(_db, "SELECT ServiceContractID FROM dbo.SalesOrderLine WHERE SalesOrderLineID = @p0", line.ReturnValue))
     Assert.Equal(PermissionType.FullAccess, comboPermission())

@@ -70,6 +70,16 @@ Public Module Ui
     End While
   End Sub
 
+  ''' <summary>Closes the message boxes open now.</summary>
+  Public Sub CloseMessageBoxes(control As Control)
+    OnUI(control, Function()
+                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                      box.Close()
+                    Next
+                    Return True
+                  End Function)
+  End Sub
+
   ''' <summary>A control's controls, every level.</summary>
   Public Iterator Function Descendants(control As Control) As IEnumerable(Of Control)
     For Each child As Control In control.Controls
@@ -562,12 +572,7 @@ Public Class SecurityScreensTests
   Private Sub Press(dialog As Control, button As RalnoRo.WinForms.Controls.Buttons.Button)
     dialog.BeginInvoke(New Action(Sub() button.ButtonControl.PerformClick()))
     Thread.Sleep(1500)
-    OnUI(_form, Function()
-                   For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
-                     box.Close()
-                   Next
-                   Return True
-                 End Function)
+    Ui.CloseMessageBoxes(_form)
   End Sub
 
   Friend Shared Iterator Function AllItems(items As IEnumerable) As IEnumerable(Of RadMenuItem)

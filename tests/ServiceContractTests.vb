@@ -252,12 +252,7 @@ Public Class ClientModelGroupScreenTests
                                    done.Set()
                                  End Sub))
     While Not done.Wait(200)
-      Ui.OnUI(_form, Function()
-                       For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
-                         box.Close()
-                       Next
-                       Return True
-                     End Function)
+      Ui.CloseMessageBoxes(_form)
     End While
     Assert.False(isAborted)
     Assert.Equal({"South", "North"}, Ui.OnUI(_form, Function() grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)("CLIENTINVOICEGROUPNAME")).ToArray()))
