@@ -62,6 +62,7 @@ Namespace Client.List
           MessageBoxHelper.ShowOK(ex.UserErrorMessage)
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
         End Try
       End With
     End Sub
