@@ -269,7 +269,7 @@ Namespace ClientAsset.List
       Else
         Dim nextControl As Control = CType(Screen.GetNextControl(ctl:=currentControl, forward:=isForward), Control)
         If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-          Return GetNextControl(nextControl, True, currentIndex, limit)
+          Return GetNextControl(nextControl, isForward, currentIndex, limit)
         Else
           Return nextControl
         End If
@@ -443,6 +443,7 @@ Namespace ClientAsset.List
     Public Sub RefreshMainFilters()
       With _cfg.Fields
         WFSV.IsSuppressEvents = True
+        Try
 
         ' Filter values are cleared only on first load. Later reloads refill the lists but keep
         ' the user's choices.
@@ -460,7 +461,9 @@ Namespace ClientAsset.List
         If Not CBool(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Success) Then Throw New ScreenDataException(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM, False, False)
         .AssetTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.AssetTypeID_CACHEITEM.Data, DAL.Silos.AssetType_SimpleList.Fields.ASSETTYPEID, DAL.Silos.AssetType_SimpleList.Fields.ASSETTYPENAME)
 
-        WFSV.IsSuppressEvents = False
+        Finally
+          WFSV.IsSuppressEvents = False
+        End Try
 
         ' The filter button is enabled only when at least one filter is chosen.
         If CBool(_cfg.DataBinder.Filters_IsValid()) Then
