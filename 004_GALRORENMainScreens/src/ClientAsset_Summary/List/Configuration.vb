@@ -308,7 +308,7 @@ Namespace ClientAsset_Summary.List
 
         If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
           ' Recursively call this function until a tabstop is found
-          nextControl = GetNextControl(nextControl, True, currentIndex, limit)
+          nextControl = GetNextControl(nextControl, isForward, currentIndex, limit)
         End If
       End If
 
