@@ -438,7 +438,7 @@ Namespace ClientInvoice.Details
       If currentIndex > limit Then Return Nothing
       Dim c As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
       If c IsNot Nothing AndAlso Not c.TabStop Then
-        Return GetNextControl(c, True, currentIndex, limit)
+        Return GetNextControl(c, isForward, currentIndex, limit)
       Else
         Return c
       End If
