@@ -74,6 +74,7 @@ Namespace ClientInvoice.Details
         ' Events are suppressed while values are pushed into the controls. Every exit from this
         ' method must set the flag back to False, as the abort branch does before it leaves.
         WFSV.IsSuppressEvents = True
+        Try
 
         If Not _cfg.IsInitialised Then
 
@@ -266,6 +267,10 @@ Namespace ClientInvoice.Details
 
         ' Cleared last, so the values just loaded count as the unchanged state.
         IsDirty = False
+
+        Finally
+          WFSV.IsSuppressEvents = False
+        End Try
 
       End With
     End Sub
