@@ -294,8 +294,8 @@ Namespace ClientInvoice.List
 
             Dim ctlReturned As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
             If ctlReturned IsNot Nothing AndAlso Not ctlReturned.TabStop Then
-                ' After the first step the search always moves forward, whatever isForward was.
-                Return GetNextControl(ctlReturned, True, currentIndex, limit)
+                ' Each further step keeps the direction given by isForward.
+                Return GetNextControl(ctlReturned, isForward, currentIndex, limit)
             Else
                 Return ctlReturned
             End If
