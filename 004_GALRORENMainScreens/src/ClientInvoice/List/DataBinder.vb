@@ -96,7 +96,7 @@ Public Class DataBinder
 							' its first "*" onward.
 							Dim errortext As String = errordatarow.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
 							unrelatedrows.Add(
-								$"{Fields.Grid_Columns.ClientInvoiceID.ColumnName}: {clientinvoiceid}{vbCrLf}{If(errortext.Substring(errortext.IndexOf("*"c)) & vbCrLf, "")}")
+								$"{Fields.Grid_Columns.ClientInvoiceID.ColumnName}: {clientinvoiceid}{vbCrLf}{If(errortext IsNot Nothing AndAlso errortext.IndexOf("*"c) >= 0, errortext.Substring(errortext.IndexOf("*"c)) & vbCrLf, "")}")
 						Else
 
 
