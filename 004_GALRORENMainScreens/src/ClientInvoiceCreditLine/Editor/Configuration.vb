@@ -226,7 +226,7 @@ Namespace ClientInvoiceCreditLine.Editor
       Dim nextControl As Control = CType(Screen.GetNextControl(ctl:=currentControl, forward:=isForward), Control)
 
       If (nextControl IsNot Nothing) AndAlso (Not nextControl.TabStop) Then
-        Return GetNextControl(nextControl, True, currentIndex, limit)
+        Return GetNextControl(nextControl, isForward, currentIndex, limit)
       Else
         Return nextControl
       End If
