@@ -49,6 +49,7 @@ Namespace ClientInvoiceCreditLine.Editor
         ' Events are suppressed while values are set here so change handlers do not react to the
         ' load. Every exit path must turn this back off.
         WFSV.IsSuppressEvents = True
+        Try
 
         ' Only on the first load are the fields reset and the ID taken from the spawn parameters.
         ' Later refreshes keep the current ID, including one set by a save.
@@ -220,6 +221,10 @@ Namespace ClientInvoiceCreditLine.Editor
         WFSV.IsSuppressEvents = False
         ' Values set by the load itself do not count as user changes.
         IsDirty = False
+        Catch
+          WFSV.IsSuppressEvents = False
+          Throw
+        End Try
 
       End With
     End Sub
