@@ -263,7 +263,7 @@ Namespace ClientInvoiceDebitLine.Editor
                                                                 forward:=isForward)
 
             'Skip controls that are not tab stops
-            If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then Return GetNextControl(nextControl, True, currentIndex, limit)
+            If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then Return GetNextControl(nextControl, isForward, currentIndex, limit)
 
             Return nextControl
         End Function
