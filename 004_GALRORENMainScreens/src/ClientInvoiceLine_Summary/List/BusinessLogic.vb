@@ -81,6 +81,7 @@ Namespace ClientInvoiceLine_Summary.List
                     Exit Sub
                 Catch custom_ex As Exception
                     MainForm.LogCustomMethodException(custom_ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceLine_Summary\ClientInvoiceLine_Summary.List\BusinessLogic.vb", "ExportClientInvoiceLine_SummaryButton_Click")
+                    MessageBoxHelper.ShowOK(custom_ex.Message)
                     Exit Sub
                 End Try
             End With
