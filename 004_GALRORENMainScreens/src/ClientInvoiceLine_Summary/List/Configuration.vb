@@ -272,8 +272,6 @@ Public Class Configuration
         RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
       End If
 
-      Me.Fields.Tabs.ResumeDrawing()
-
 
     Catch ex As GALROREN.Common.Structures.ScreenDataException
 
@@ -284,6 +282,8 @@ Public Class Configuration
       MyBase.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoiceLine_Summary\ClientInvoiceLine_Summary.List\Configuration.vb", "Refresh")
 
     Finally
+
+      Me.Fields.Tabs.ResumeDrawing()
 
       ' Aborts flagged as validation are not reported as critical errors.
       If MyBase.IsAbortAndClose AndAlso MyBase.IsNotValidation Then My.Forms.MainForm.ScreenCriticalError(Me)
@@ -332,8 +332,8 @@ Public Class Configuration
   End Sub
 
   ''' <summary>
-  ''' Skips controls whose TabStop is False. After the first step it always moves forward, whatever
-  ''' isForward was. With limit 50, the 51st call returns Nothing, which bounds the recursion.
+  ''' Skips controls whose TabStop is False, keeping the direction given by isForward. With limit 50,
+  ''' the 51st call returns Nothing, which bounds the recursion.
   ''' </summary>
   Friend Function GetNextControl(ByVal currentControl As Control, ByVal isForward As Boolean, Optional ByVal currentIndex As Integer = 0, Optional ByVal limit As Integer = 50) As Control
 
@@ -344,7 +344,7 @@ Public Class Configuration
 
     If nextControl IsNot Nothing Then
       If Not nextControl.TabStop Then
-        Return GetNextControl(nextControl, True, currentIndex, limit)
+        Return GetNextControl(nextControl, isForward, currentIndex, limit)
       Else
         Return nextControl
       End If
