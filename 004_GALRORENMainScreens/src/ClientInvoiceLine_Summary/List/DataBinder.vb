@@ -190,6 +190,7 @@ Namespace ClientInvoiceLine_Summary.List
         ' Events are suppressed while filter values are set in code, so each assignment does not
         ' trigger its change handlers. They are turned back on near the end of this method.
         Settings.WFSV.IsSuppressEvents = True
+        Try
 
         'Unset Default values for SpawnCall parameters after first grid data load
         While Not _cfg.IsInitialised
@@ -402,9 +403,11 @@ Namespace ClientInvoiceLine_Summary.List
 
         ClientInvoiceIDFilterSelector_SetDisplayValue()
 
-        ' Events come back on before the validity check. Any exception thrown earlier in this
-        ' method leaves them suppressed.
-        Settings.WFSV.IsSuppressEvents = False
+        ' Events come back on before the validity check, even when an exception is thrown earlier
+        ' in this method.
+        Finally
+          Settings.WFSV.IsSuppressEvents = False
+        End Try
 
         'Grid Filters Valid
         If _cfg.DataBinder.Filters_IsValid Then
