@@ -495,9 +495,10 @@ Public Class BusinessLogic
 
     With _cfg.Fields
       If Not .ClientInvoiceQueryID.HasValue Then
-        ' The dirty flag is cleared and permissions refreshed before closing, so the main form
+        ' The dirty flags are cleared and permissions refreshed before closing, so the main form
         ' leaves modal mode and other screens unlock.
         _cfg.DataBinder.IsDirty = False
+        .ClientInvoiceQueryFileGrid.IsDirty = False
         Main_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Other)
         MainForm.CloseScreen(_cfg)
       Else
