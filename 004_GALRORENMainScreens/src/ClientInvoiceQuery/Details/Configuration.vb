@@ -200,8 +200,6 @@ Namespace ClientInvoiceQuery.Details
 
 				If APSV.IsRefreshMenuCount = True Then MainForm.RefreshMenuItems()
 
-				Fields.Tabs.ResumeDrawing()
-
 			Catch exScreen As ScreenDataException
 				SetAbortAndClose(exScreen, exScreen.Message, exScreen.ParameterText, exScreen.UserErrorMessage, Nothing)
 
@@ -209,6 +207,8 @@ Namespace ClientInvoiceQuery.Details
 				SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing)
 
 			Finally
+				Fields.Tabs.ResumeDrawing()
+
 				' On abort, the dirty flag is cleared and permissions are reapplied before the
 				' critical error is reported.
 				If IsAbortAndClose = True AndAlso IsNotValidation Then
@@ -270,7 +270,7 @@ Namespace ClientInvoiceQuery.Details
 			Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
 			If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
-				Return GetNextControl(nextControl, True, currentIndex, limit)
+				Return GetNextControl(nextControl, isForward, currentIndex, limit)
 			Else
 				Return nextControl
 			End If
