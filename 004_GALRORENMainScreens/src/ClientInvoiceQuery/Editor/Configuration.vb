@@ -260,7 +260,7 @@ Public Class Configuration
         Dim ctl As Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
         If ctl IsNot Nothing AndAlso (Not ctl.TabStop) Then
-            Return GetNextControl(ctl, True, currentIndex, limit)
+            Return GetNextControl(ctl, isForward, currentIndex, limit)
         Else
             Return ctl
         End If
