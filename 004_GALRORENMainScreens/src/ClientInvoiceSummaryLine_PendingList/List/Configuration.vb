@@ -197,7 +197,7 @@ Public Class Configuration
 		If currentIndex > limit Then Return Nothing
 
 		Dim ctl As Control = Screen.GetNextControl(currentControl, isForward)
-		If ctl IsNot Nothing AndAlso ctl.TabStop = False Then Return GetNextControl(ctl, True, currentIndex, limit)
+		If ctl IsNot Nothing AndAlso ctl.TabStop = False Then Return GetNextControl(ctl, isForward, currentIndex, limit)
 		Return ctl
 	End Function
 	Friend Sub SelectNextControl(currentControl As Control, isForward As Boolean)
