@@ -117,9 +117,10 @@ Namespace ClientInvoiceSummaryLine_PendingList.List
               If Not FoundRows.Any Then
 
                 ' Collect the ID and the error text so the user can fix the problem.
-                Dim InvoicelinetypeName As String = dr.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
+                Dim InvoicelinetypeName As String = If(dr.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName), "")
+                Dim StarIndex As Int32 = InvoicelinetypeName.IndexOf("*"c)
                 ' Each entry shows the key, then the error text from its first "*" onward.
-                IDsMissing.Add($"{Fields.Grid_Columns.InvoiceLineTypeID.ColumnName}: {ID}{vbCrLf}{If(InvoicelinetypeName.Substring(InvoicelinetypeName.IndexOf("*"c)) & vbCrLf, "")}")
+                IDsMissing.Add($"{Fields.Grid_Columns.InvoiceLineTypeID.ColumnName}: {ID}{vbCrLf}{If(StarIndex >= 0, InvoicelinetypeName.Substring(StarIndex) & vbCrLf, "")}")
 
               Else
 
@@ -216,6 +217,7 @@ Namespace ClientInvoiceSummaryLine_PendingList.List
       ' Suppresses events while filter values and combo lists are set here, so this code's own
       ' assignments are not handled as user filter changes.
       WFSV.IsSuppressEvents = True
+      Try
 
       ' 1. SET DEFAULT FILTER VALUES
       If Not _cfg.IsInitialised Then
@@ -300,7 +302,9 @@ Namespace ClientInvoiceSummaryLine_PendingList.List
       End If
 
       SalesOrderIDFilterSelector_SetDisplayValue()
+      Finally
       WFSV.IsSuppressEvents = False
+      End Try
 
       ' 5 HIDE OR SHOW CONTROLS DEPENDING ON THE USER OPTIONS.
       If _cfg.DataBinder.Filters_IsValid Then
