@@ -342,7 +342,7 @@ Public Class Configuration
                                                                 System.Windows.Forms.Control)
 
         If Not nextControl Is Nothing AndAlso Not nextControl.TabStop Then
-            Return GetNextControl(nextControl, True, currentIndex, limit)
+            Return GetNextControl(nextControl, isForward, currentIndex, limit)
         Else
             Return nextControl
         End If
