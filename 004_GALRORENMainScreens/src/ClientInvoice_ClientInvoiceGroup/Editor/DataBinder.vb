@@ -24,6 +24,7 @@ Namespace ClientInvoice_ClientInvoiceGroup.Editor
         Public Sub RefreshControls()
             With _cfg.Fields
                 WFSV.IsSuppressEvents = True
+                Try
                 ' Before initialisation both selections are cleared, so the first pass finds no
                 ' client and hides the group list.
                 If Not _cfg.IsInitialised Then
@@ -58,7 +59,9 @@ Namespace ClientInvoice_ClientInvoiceGroup.Editor
                     .ClientInvoiceGroupIDComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.Hidden
 
                 End If
-                WFSV.IsSuppressEvents = False
+                Finally
+                    WFSV.IsSuppressEvents = False
+                End Try
                 IsDirty = False
             End With
         End Sub
