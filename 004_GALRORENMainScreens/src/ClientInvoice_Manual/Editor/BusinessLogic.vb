@@ -231,28 +231,21 @@ Namespace ClientInvoice_Manual.Editor
                 End If
 
                 If saveResult And isOK Then
-                    ' Close-on-save sets DialogResult OK, which ends the modal dialog. Otherwise,
-                    ' when not resetting, the screen reloads now, before the totals are
-                    ' recalculated.
+                    ' Close-on-save sets DialogResult OK, which ends the modal dialog.
                     If _cfg.IsCloseOnSave Then
                         _cfg.DialogForm.DialogResult = Windows.Forms.DialogResult.OK
-                    Else
-                        If Not _cfg.IsResetOnSave Then
-                            _cfg.IsInitialised = False
-                            _cfg.Refresh()
-                        End If
                     End If
                 End If
 
                 If isPostSaveOK Then
-                    ' Totals are recalculated only after a successful save, and before any reset
+                    ' Totals are recalculated only after a successful save, and before any
                     ' reload below.
                     _cfg.BusinessLogic.PostSave()
                 End If
                 If saveResult And isOK Then
-                    ' A reset reload runs after PostSave, so the reloaded controls show the
+                    ' A reload runs after PostSave, so the reloaded controls show the
                     ' recalculated totals.
-                    If _cfg.IsResetOnSave Then
+                    If _cfg.IsResetOnSave OrElse Not _cfg.IsCloseOnSave Then
                         _cfg.IsInitialised = False
                         _cfg.Refresh()
                     End If
