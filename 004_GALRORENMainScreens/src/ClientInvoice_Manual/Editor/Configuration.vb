@@ -244,7 +244,7 @@ Namespace ClientInvoice_Manual.Editor
             If nextCtl IsNot Nothing Then
 
                 If nextCtl.TabStop = False Then
-                    Return GetNextControl(currentControl:=nextCtl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+                    Return GetNextControl(currentControl:=nextCtl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
                 End If
 
             End If
