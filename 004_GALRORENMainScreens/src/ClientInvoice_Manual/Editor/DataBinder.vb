@@ -62,6 +62,7 @@ Namespace ClientInvoice_Manual.Editor
                 SCREENDATA.ClientIDComboBox_CACHEITEM = APSV.DataLayer.Client_SimpleList.Get(Nothing, f.ClientInvoiceID Is Nothing, False, False, False, False, False, False, False, Nothing)
                 ' A failed client list load throws rather than leaving the combo empty.
                 If Not SCREENDATA.ClientIDComboBox_CACHEITEM.Success Then
+                    WFSV.IsSuppressEvents = False
                     Throw New ScreenDataException(SCREENDATA.ClientIDComboBox_CACHEITEM, False, False)
                 End If
                 f.ClientIDComboBox.Initialize(SCREENDATA.ClientIDComboBox_CACHEITEM.Data, Client_SimpleList.Fields.CLIENTID, Client_SimpleList.Fields.CLIENTNAME)
