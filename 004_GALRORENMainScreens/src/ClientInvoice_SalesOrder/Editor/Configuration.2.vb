@@ -131,9 +131,10 @@ Namespace ClientInvoice_SalesOrder.Editor
 
             With _cfg.Fields
 
-                ' If anything below throws, the line that sets IsSuppressEvents back to False is
-                ' not reached.
+                ' If anything below throws, IsSuppressEvents is still set back to False in the
+                ' Finally block.
                 WFSV.IsSuppressEvents = True
+                Try
 
                 ' Only before initialisation are the client and order cleared. A refresh after
                 ' that keeps the user's choices and only reloads the list.
@@ -163,7 +164,9 @@ Namespace ClientInvoice_SalesOrder.Editor
                 SalesOrderIDSelector_SetDisplayValue()
 
 
+                Finally
                 WFSV.IsSuppressEvents = False
+                End Try
 
                 ' Values set above while events were suppressed must not leave the screen dirty,
                 ' so the flag is reset last.
