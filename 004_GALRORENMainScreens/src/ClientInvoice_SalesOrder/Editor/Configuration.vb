@@ -228,7 +228,7 @@ Public Class Configuration
 
     Dim nextControl As Control = Screen.GetNextControl(currentControl, isForward)
     If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
-      Return GetNextControl(nextControl, True, currentIndex, limit)
+      Return GetNextControl(nextControl, isForward, currentIndex, limit)
     End If
     Return nextControl
   End Function
