@@ -262,7 +262,7 @@ Public Class Configuration
         Dim ctl As Control = Screen.GetNextControl(currentControl, isForward)
         If (Not ctl Is Nothing) Then
             If (Not ctl.TabStop) Then
-                Return GetNextControl(ctl, True, currentIndex, limit)
+                Return GetNextControl(ctl, isForward, currentIndex, limit)
             Else
                 Return ctl
             End If
