@@ -753,9 +753,10 @@ Namespace ClientPrice.Details
 
             If Not .ClientPriceID.HasValue Then 'NEW
 
-                ' The dirty flag is cleared and permissions are recomputed before closing, so the
+                ' The dirty flags are cleared and permissions are recomputed before closing, so the
                 ' main form's modal lock is released from the new state.
                 _cfg.DataBinder.IsDirty = False
+                .Grid.IsDirty = False
                 Main_RefreshControlPermissions(UserInteractionType.User_Multi)
                 MainForm.CloseScreen(_cfg)
 
@@ -779,9 +780,9 @@ Namespace ClientPrice.Details
 
         With _cfg.Fields
 
-            ' Leaving the grid while it fails validation drops an unfinished new row. The check
-            ' covers the whole grid, not just this row.
-            If Not Me.Grid_IsValid AndAlso .Grid.CurrentRow IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow Then
+            ' Leaving the grid while the new row fails validation drops that unfinished row. The
+            ' check covers only this row, not the whole grid.
+            If .Grid.CurrentRow IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow AndAlso Not Me.Grid_RowIsValid(.Grid.CurrentRow) Then
                 Call .Grid.DeleteCurrentRow()
             End If
 
