@@ -276,7 +276,7 @@ Public Class Configuration
     Dim nextControl As Control = Screen.GetNextControl(currentControl, isForward)
     If (nextControl IsNot Nothing) AndAlso (Not nextControl.TabStop) Then
 
-      Return GetNextControl(nextControl, True, currentIndex, limit)
+      Return GetNextControl(nextControl, isForward, currentIndex, limit)
 
     End If
 
