@@ -58,6 +58,7 @@ Public Class DataBinder
             ' Setting the fields below raises change events, which must not run against half-set
             ' values. Every exit path has to turn suppression off again.
             WFSV.IsSuppressEvents = True ' Suppress events until all values are set
+            Try
 
             ' Set initial form values from fields
             If Not _cfg.IsInitialised Then
@@ -82,7 +83,9 @@ Public Class DataBinder
             If .ClientPriceID IsNot Nothing Then .IsCostPlus = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.ClientPrice.Fields.ISCOSTPLUS)
             If .ClientPriceID IsNot Nothing Then .IsNotCostPlus = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(GALROREN.Common.DAL.Silos.ClientPrice.Fields.ISNOTCOSTPLUS)
 
-            WFSV.IsSuppressEvents = False
+            Finally
+                WFSV.IsSuppressEvents = False
+            End Try
             ' The values above were set by code, not by the user, so the screen starts clean.
             IsDirty = False
         End With
@@ -237,6 +240,7 @@ Public Class DataBinder
         With _cfg.Fields
 
             WFSV.IsSuppressEvents = True ' Suppress events until all values are set
+            Try
 
             ' Set initial form values from fields
             If Not _cfg.IsInitialised Then
@@ -352,8 +356,10 @@ Public Class DataBinder
                 .AssetModelIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.View_Only
             End If
 
+            Finally
             ' Events are re-enabled before the filter button state is set.
             WFSV.IsSuppressEvents = False ' Re-enable events
+            End Try
 
             ' Mark the filter button if valid filters are present
             ' Set the Modal Permission Type for the FilterPanelFilterButton control
