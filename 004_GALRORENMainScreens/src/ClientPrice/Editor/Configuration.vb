@@ -449,7 +449,7 @@ Public Class Configuration
 
             'Skip over the controls that are not tab stops
             If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-                GetNextControl = GetNextControl(nextControl, True, currentIndex, limit)
+                GetNextControl = GetNextControl(nextControl, isForward, currentIndex, limit)
             Else
                 GetNextControl = nextControl
             End If
