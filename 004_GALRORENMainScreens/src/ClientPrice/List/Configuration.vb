@@ -269,14 +269,14 @@ Public Class Configuration
 
             End If
 
-            Me.Fields.Tabs.ResumeDrawing()
-
         Catch ex As ScreenDataException
             SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, Nothing)
         Catch ex As Exception
             SetAbortAndClose(ex)
 
         Finally
+
+            Me.Fields.Tabs.ResumeDrawing()
 
             ' Only non-validation aborts are reported as critical. The dirty flag and grid
             ' permissions are reset before that report.
