@@ -142,6 +142,7 @@ Public Class DataBinder
 			' Events are suppressed while the filters are cleared and their lists reloaded, so the
 			' value changes do not act as user changes.
 			WFSV.IsSuppressEvents = True
+			Try
 
 			If Not _cfg.IsInitialised Then
 				.FromDateFilterDatePicker.Value = Nothing
@@ -231,7 +232,9 @@ Public Class DataBinder
 			End If
 
 
-			WFSV.IsSuppressEvents = False
+			Finally
+				WFSV.IsSuppressEvents = False
+			End Try
 
 			' The filter button stays hidden until a date and a client are chosen and the date is
 			' within the picker's range.
