@@ -303,7 +303,7 @@ Namespace ClientPriceItem.Editor
 
                 ' A control without TabStop is skipped by recursing from it.
                 If ctl IsNot Nothing AndAlso Not ctl.TabStop Then
-                    Return GetNextControl(ctl, True, currentIndex, limit)
+                    Return GetNextControl(ctl, isForward, currentIndex, limit)
                 Else
                     Return ctl
                 End If
