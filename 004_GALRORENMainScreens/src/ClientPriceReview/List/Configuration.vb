@@ -335,7 +335,7 @@ Public Class Configuration
 
         If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
 
-            Return GetNextControl(nextControl, True, currentIndex, limit)
+            Return GetNextControl(nextControl, isForward, currentIndex, limit)
 
         End If
 
