@@ -164,6 +164,7 @@ Namespace ClientPriceReview.List
 			With _cfg.Fields
 				'Avoid triggering Change Events when initialising Filters. 
 				WFSV.IsSuppressEvents = True
+				Try
 
 				' Filters are blanked only on first load. Later refreshes keep whatever the user
 				' chose.
@@ -187,7 +188,9 @@ Namespace ClientPriceReview.List
 					.ClientIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.ClientID
 				End If
 
+				Finally
 				WFSV.IsSuppressEvents = False
+				End Try
 
 				'Set 'Filtered' status of the Filter Button
 				If _cfg.DataBinder.Filters_IsValid Then
