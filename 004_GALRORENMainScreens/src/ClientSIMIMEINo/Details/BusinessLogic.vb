@@ -88,6 +88,7 @@ Public Class BusinessLogic
         Catch ex As Exception
 
             MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientSIMIMEINo\ClientSIMIMEINo.Details\BusinessLogic.vb", "ExportClientSIMIMEIReportButton_Click")
+            MessageBoxHelper.ShowOK(ex.Message)
             Exit Sub
 
         End Try
