@@ -261,8 +261,6 @@ Public Class Configuration
                 RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
             End If
 
-            Fields.Tabs.ResumeDrawing()
-
         Catch ex As Common.Structures.ScreenDataException
             MyBase.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
             Exit Sub
@@ -270,6 +268,10 @@ Public Class Configuration
             MyBase.SetAbortAndClose(ex)
             Exit Sub
         Finally
+            If Fields IsNot Nothing AndAlso Fields.Tabs IsNot Nothing Then
+                Fields.Tabs.ResumeDrawing()
+            End If
+
             ' Outside validation, the dirty flag is cleared and permissions are reapplied before
             ' the critical error is reported.
             If MyBase.IsAbortAndClose AndAlso MyBase.IsNotValidation Then
