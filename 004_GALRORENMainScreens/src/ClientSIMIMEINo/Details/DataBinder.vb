@@ -151,12 +151,12 @@ Namespace ClientSIMIMEINo.Details
 								If Not gridRows.Any Then
 	
 									' Unable to locate a related grid row.
-									Dim _Error As String = errorRow.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
+									Dim _Error As String = If(errorRow.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName), "")
 	
 									' Each entry gives the key, then the error text from its first
 									' "*" onward.
 									_unableToRestoreRows.Add(
-										$"{Fields.Grid_Columns.ClientSIMIMEIID.ColumnName}: {_ClientSIMIMEIID}{vbNewLine}{If($"{_Error.Substring(_Error.IndexOf("*"c))}{vbNewLine}", "")}")
+										$"{Fields.Grid_Columns.ClientSIMIMEIID.ColumnName}: {_ClientSIMIMEIID}{vbNewLine}{If(_Error.IndexOf("*"c) >= 0, $"{_Error.Substring(_Error.IndexOf("*"c))}{vbNewLine}", "")}")
 	
 								Else
 	
