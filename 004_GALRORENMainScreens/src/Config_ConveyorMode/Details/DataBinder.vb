@@ -71,6 +71,7 @@ Namespace Config_ConveyorMode.Details
 
                 'DETAIL CONTROLS
                 WFSV.IsSuppressEvents = True
+                Try
 
                 'CLEAN INITIAL
                 If Not _cfg.IsInitialised Then
@@ -274,6 +275,9 @@ Namespace Config_ConveyorMode.Details
                 WFSV.IsSuppressEvents = False
                 ' Values loaded by code are not user edits, so the screen starts clean.
                 Me.IsDirty = False
+                Finally
+                    WFSV.IsSuppressEvents = False
+                End Try
 
             End With
 
