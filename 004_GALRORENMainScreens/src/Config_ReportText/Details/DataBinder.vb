@@ -138,7 +138,12 @@ Public Class DataBinder
          End If
 
          'Load -> SCREENDATA.CacheItem 
-         LoadScreenData()
+         Try
+            LoadScreenData()
+         Catch
+            WFSV.IsSuppressEvents = False
+            Throw
+         End Try
 
          ' Events must be switched back on before this early exit, otherwise the screen would be
          ' left with event suppression on after an aborted load. IsDirty is not reset on this
