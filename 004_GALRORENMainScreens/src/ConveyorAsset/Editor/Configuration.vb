@@ -223,7 +223,7 @@ Namespace ConveyorAsset.Editor
                 Dim nextCtl As Control = Screen.GetNextControl(currentControl, isForward)
 
                 If nextCtl IsNot Nothing AndAlso nextCtl.TabStop = False Then
-                    GetNextControl = GetNextControl(nextCtl, True, currentIndex, limit)
+                    GetNextControl = GetNextControl(nextCtl, isForward, currentIndex, limit)
                 Else
                     GetNextControl = nextCtl
                 End If
