@@ -56,6 +56,7 @@ Namespace ConveyorAsset.Editor
                 ' Events stay suppressed for the whole rebind and are switched back on at both
                 ' exits below.
                 RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = True
+                Try
 
                 ' On first show only, the message boxes are cleared and the ID is taken afresh
                 ' from the spawn parameters.
@@ -95,6 +96,10 @@ Namespace ConveyorAsset.Editor
                 ' *** Post Silo/Control Logic
 
                 Me.IsDirty = False
+
+                Finally
+                    RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+                End Try
 
             End With
 
