@@ -271,7 +271,7 @@ Inherits RalnoRo.WinForms.Base.Configuration
       '   OR
       '2. Until we reach the limit (default 50 times)
       If Not nextControl.TabStop Then
-        Return GetNextControl(nextControl, True, currentIndex, limit)
+        Return GetNextControl(nextControl, isForward, currentIndex, limit)
       Else
         Return nextControl
       End If
