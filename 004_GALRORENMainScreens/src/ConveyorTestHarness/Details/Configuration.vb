@@ -291,7 +291,7 @@ Public Class Configuration
         If result IsNot Nothing AndAlso Not result.TabStop Then
             ' If the control is not a TabStop then recurse to get the next control.
             ' for example the inner containers of Grid controls are not tabStops
-            Return GetNextControl(result, True, currentIndex, limit)
+            Return GetNextControl(result, isForward, currentIndex, limit)
         End If
         Return result
 
