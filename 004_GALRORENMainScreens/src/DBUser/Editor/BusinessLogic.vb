@@ -815,17 +815,9 @@ Namespace DBUser.Editor
 
                 If saveResult And saveTable Then
 
-                    ' Close-on-save ends the dialog with OK. Otherwise, unless the screen resets,
-                    ' it reloads the just-saved DBUserID, so a new user reopens as an existing
-                    ' record.
+                    ' Close-on-save ends the dialog with OK.
                     If _cfg.IsCloseOnSave Then
                         _cfg.DialogForm.DialogResult = DialogResult.OK
-                    Else
-                        If Not _cfg.IsResetOnSave Then
-                            _cfg.IsInitialised = False
-                            _cfg.SpawnParameters.DBUserID = .DBUserID
-                            _cfg.Refresh()
-                        End If
                     End If
                 End If
 
@@ -835,9 +827,15 @@ Namespace DBUser.Editor
 
                 If saveResult And saveTable Then
                     ' Runs after Main_PostSave_Action, which reads the display name and the
-                    ' previous ID and email from the fields.
+                    ' previous ID and email from the fields. Unless the screen resets or closes,
+                    ' it reloads the just-saved DBUserID, so a new user reopens as an existing
+                    ' record.
                     If _cfg.IsResetOnSave Then
                         _cfg.IsInitialised = False
+                        _cfg.Refresh()
+                    ElseIf Not _cfg.IsCloseOnSave Then
+                        _cfg.IsInitialised = False
+                        _cfg.SpawnParameters.DBUserID = .DBUserID
                         _cfg.Refresh()
                     End If
                 End If
