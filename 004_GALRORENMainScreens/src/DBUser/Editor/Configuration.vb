@@ -315,7 +315,7 @@ Public Class Configuration
 
         ' A control that is not a tab stop is skipped by searching again from it.
         If Not ctl Is Nothing AndAlso ctl.TabStop = False Then
-            Return GetNextControl(currentControl:=ctl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+            Return GetNextControl(currentControl:=ctl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
         Else
             ' This is Nothing when the form finds no next control.
             Return ctl
