@@ -218,7 +218,7 @@ Namespace DBUser_Options.Editor
         End Sub
         ''' <summary>
         ''' Skips controls that are not tab stops by recursing. Once a skipped control is found, the
-        ''' search continues forwards regardless of isForward. With the default limit of 50, the
+        ''' search continues in the direction given by isForward. With the default limit of 50, the
         ''' 51st call returns Nothing.
         ''' </summary>
         Friend Function GetNextControl(ByVal currentControl As Control, ByVal isForward As Boolean, Optional ByVal currentIndex As Integer = 0, Optional ByVal limit As Integer = 50) As Control
@@ -233,7 +233,7 @@ Namespace DBUser_Options.Editor
 			Dim ctl As Control = CType(Screen.GetNextControl(ctl:=currentControl, forward:=isForward), Control)
 
 			If ctl IsNot Nothing AndAlso Not ctl.TabStop Then
-				Return GetNextControl(ctl, True, currentIndex, limit)
+				Return GetNextControl(ctl, isForward, currentIndex, limit)
 			Else
 				Return ctl
 			End If
