@@ -218,7 +218,6 @@ Public Class Configuration
             Else
                 RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(IsContentShowing)
             End If
-            Me.Fields.Tabs.ResumeDrawing()
         Catch dataException As ScreenDataException
             SetAbortAndClose(dataException, dataException.Message, dataException.ParameterText, dataException.UserErrorMessage)
 
@@ -226,6 +225,7 @@ Public Class Configuration
             SetAbortAndClose(exception)
 
         Finally
+            Me.Fields.Tabs.ResumeDrawing()
             ' When aborting, the dirty flag is cleared and the grid permissions are reapplied
             ' before the critical error is raised. Validation aborts skip this.
             If IsAbortAndClose AndAlso IsNotValidation Then
