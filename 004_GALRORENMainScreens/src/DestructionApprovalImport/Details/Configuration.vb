@@ -276,7 +276,7 @@ Namespace DestructionApprovalImport.Details
             Else
                 Dim nextControl As Control = CType(Screen.GetNextControl(ctl:=currentControl, forward:=isForward), Control)
                 If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-                    result = GetNextControl(nextControl, True, currentIndex, limit)
+                    result = GetNextControl(nextControl, isForward, currentIndex, limit)
                 Else
                     result = nextControl
                 End If
