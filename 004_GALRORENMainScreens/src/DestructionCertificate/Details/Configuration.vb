@@ -224,12 +224,12 @@ Public Class Configuration
                 My.Forms.MainForm.RefreshMenuItems()
             End If
 
-            Fields.Tabs.ResumeDrawing()
         Catch dex As ScreenDataException
             SetAbortAndClose(dex, dex.Message, dex.ParameterText, dex.UserErrorMessage)
         Catch ex As Exception
             SetAbortAndClose(ex)
         Finally
+            Fields.Tabs.ResumeDrawing()
             ' A validation failure leaves the screen open. Any other abort discards the dirty
             ' flag, resets control permissions and reports a critical error.
             If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
@@ -291,7 +291,7 @@ Public Class Configuration
 
         ' A control that is not a tab stop is passed over by searching again from it.
         If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-            Return GetNextControl(nextControl, True, currentIndex, limit)
+            Return GetNextControl(nextControl, isForward, currentIndex, limit)
         End If
 
         Return nextControl
