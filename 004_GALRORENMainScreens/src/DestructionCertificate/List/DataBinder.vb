@@ -45,7 +45,7 @@ Namespace DestructionCertificate.List
 								If Not matchedRows.Any Then
 									' Failed to locate the row on the grid
 									Dim errorText As String = errorDR.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
-									unresolvableErrors.Add($"{Fields.Grid_Columns.DestructionCertificateID.ColumnName}: {errorID}{vbCrLf}{If(errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
+									unresolvableErrors.Add($"{Fields.Grid_Columns.DestructionCertificateID.ColumnName}: {errorID}{vbCrLf}{If(errorText IsNot Nothing AndAlso errorText.IndexOf("*"c) >= 0, errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
 								Else
 									' Located the row on the grid. Update it.
 									returnedData.Rows(returnedData.Rows.IndexOf(matchedRows(0))).ItemArray = errorDR.ItemArray
