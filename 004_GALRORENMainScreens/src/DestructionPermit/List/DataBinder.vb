@@ -69,11 +69,12 @@ Namespace DestructionPermit.List
                                 Dim mappedRow = From row As DataRow In dt.Rows Where row.Field(Of Integer?)(Fields.Grid_Columns.DestructionPermitID.ColumnName) = errorRowLinkId Select row
 
                                 ' The permit no longer exists, so its ID and error text from the
-                                ' first "*" onward are collected for the warning instead of being
-                                ' dropped.
+                                ' first "*" onward (or the whole text when it has no "*") are
+                                ' collected for the warning instead of being dropped.
                                 If Not mappedRow.Any Then
-                                    Dim errorMessage As String = errorRow.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
-                                    unmergedErrorIds.Add($"{Fields.Grid_Columns.DestructionPermitID.ColumnName}: {errorRowLinkId}{vbCrLf}{errorMessage.Substring(errorMessage.IndexOf("*"c)) & vbCrLf}")
+                                    Dim errorMessage As String = If(errorRow.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName), "")
+                                    Dim starIndex As Integer = errorMessage.IndexOf("*"c)
+                                    unmergedErrorIds.Add($"{Fields.Grid_Columns.DestructionPermitID.ColumnName}: {errorRowLinkId}{vbCrLf}{If(starIndex >= 0, errorMessage.Substring(starIndex), errorMessage) & vbCrLf}")
 
                                 Else
                                     ' The whole row is replaced by the error row, so the user's
