@@ -478,6 +478,8 @@ Namespace DispatchLoad.Details
           _cfg.TabFilterEventTally.Decrement()
           _cfg.BusinessLogic.RefreshGrids_StockLocation_DispatchPalletTab(sender, e)
 
+          RefreshState()
+
         End With
 
       Catch ex As GALROREN.Common.Structures.ScreenDataException
@@ -586,6 +588,8 @@ Namespace DispatchLoad.Details
 
           _cfg.TabFilterEventTally.Decrement()
           _cfg.BusinessLogic.RefreshGrids_SalesOrderLineTab(sender, e)
+
+          RefreshState()
 
         End With
 
