@@ -352,7 +352,7 @@ Namespace DispatchLoad.Details
             ' When nextControl is Nothing, the comparison yields Nothing, which If treats as
             ' False, so Nothing is returned.
             If nextControl?.TabStop = False Then
-                Return GetNextControl(nextControl, True, currentIndex, limit)
+                Return GetNextControl(nextControl, isForward, currentIndex, limit)
             Else
                 Return nextControl
             End If
