@@ -129,6 +129,8 @@ Public Class DataBinder
       ' Suppress our events from firing as we set our initial values.
       WFSV.IsSuppressEvents = True
 
+      Try
+
       ' Only on the first refresh are the controls cleared and the key taken from the spawn
       ' parameters. Later refreshes keep the current DispatchLoadID, e.g. the one set by
       ' Main_Save, and reload that record.
@@ -233,8 +235,11 @@ Public Class DataBinder
 ' You must check if you have a parent ID to call parent level lookups. Otherwise the query takes forever to run.
       If .DispatchLoadID IsNot Nothing Then .HaulierIDComboBox.SelectedValue = SCREENDATA.CacheItem.GetSingleValue(Of Integer?)(Silos.DispatchLoad.Fields.HAULIERID)
 
+      Finally
+
       ' Re-instate our events
       WFSV.IsSuppressEvents = False
+      End Try
 
       ' Values set above are not user edits, so the screen starts clean.
       IsDirty = False
