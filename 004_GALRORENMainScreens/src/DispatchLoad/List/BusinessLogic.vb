@@ -91,6 +91,7 @@ Public Class BusinessLogic
             Return
         Catch ex As Exception
             Call MainForm.LogCustomMethodException(ex)
+            Call MessageBoxHelper.ShowOK(ex.Message)
             Return
         End Try
     End Sub
