@@ -242,13 +242,13 @@ Namespace DispatchLoad.List
           RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(IsContentShowing)
         End If
 
-        Fields.Tabs.ResumeDrawing()
-
       Catch ex As GALROREN.Common.Structures.ScreenDataException
         SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
       Catch ex As Exception
         SetAbortAndClose(ex)
       Finally
+        Fields.Tabs.ResumeDrawing()
+
         ' Unlike Initialise, the critical error is raised only when IsNotValidation is also true.
         If IsAbortAndClose AndAlso IsNotValidation Then MainForm.ScreenCriticalError(Me)
       End Try
@@ -298,7 +298,7 @@ Namespace DispatchLoad.List
       Dim returnCtrl = CType(Screen.GetNextControl(ctl:=currentControl, forward:=isForward), Control)
 
       If returnCtrl IsNot Nothing AndAlso Not returnCtrl.TabStop Then
-        Return GetNextControl(currentControl:=returnCtrl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+        Return GetNextControl(currentControl:=returnCtrl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
       End If
 
       Return returnCtrl
