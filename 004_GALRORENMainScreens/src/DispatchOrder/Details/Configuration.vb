@@ -592,7 +592,7 @@ Namespace DispatchOrder.Details
                 If nextControl.TabStop = False Then
                     ' Recursion continues from the skipped control, so a run of non-tab-stop
                     ' controls uses several steps of the limit.
-                    Return GetNextControl(nextControl, True, currentIndex, limit)
+                    Return GetNextControl(nextControl, isForward, currentIndex, limit)
                 Else : Return nextControl
                 End If
             End If
