@@ -617,7 +617,7 @@ Public Class DataBinder
 								Dim filteredDataRows = gridData.Rows.Cast(Of DataRow)().Where(Function(row) row.Field(Of Integer?)(Fields.DispatchOrderFileGrid_Columns.DispatchOrderFileID.ColumnName) = dispatchOrderFileID).Select(Function(row) row)
 								If Not filteredDataRows.Any() Then
 									Dim errorText As String = errorRow.Field(Of String)(Fields.DispatchOrderFileGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
-									rowError.Add(String.Format("{0}: {1}{2}{3}", Fields.DispatchOrderFileGrid_Columns.DispatchOrderFileID.ColumnName, dispatchOrderFileID, vbCrLf, If(errorText.Substring(errorText.IndexOf("*"c)) + vbCrLf, "")))
+									rowError.Add(String.Format("{0}: {1}{2}{3}", Fields.DispatchOrderFileGrid_Columns.DispatchOrderFileID.ColumnName, dispatchOrderFileID, vbCrLf, If(errorText IsNot Nothing AndAlso errorText.IndexOf("*"c) >= 0, errorText.Substring(errorText.IndexOf("*"c)) + vbCrLf, "")))
 								Else
 									gridData.Rows(gridData.Rows.IndexOf(filteredDataRows(0))).ItemArray = errorRow.ItemArray
 								End If
