@@ -267,7 +267,7 @@ Namespace DispatchOrder.List
 			currentIndex += 1
 			If currentIndex > limit Then Return Nothing
 			Dim ctl As Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
-			If ctl IsNot Nothing AndAlso Not ctl.TabStop Then ctl = GetNextControl(ctl, True, currentIndex, limit)
+			If ctl IsNot Nothing AndAlso Not ctl.TabStop Then ctl = GetNextControl(ctl, isForward, currentIndex, limit)
 			Return ctl
 		End Function
 
