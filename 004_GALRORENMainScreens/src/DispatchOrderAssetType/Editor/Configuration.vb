@@ -259,7 +259,7 @@ Public Class Configuration
 		If NextControl IsNot Nothing AndAlso
 		 Not NextControl.TabStop Then
 
-			Return GetNextControl(NextControl, True, currentIndex, limit)
+			Return GetNextControl(NextControl, isForward, currentIndex, limit)
 
 		Else
 
