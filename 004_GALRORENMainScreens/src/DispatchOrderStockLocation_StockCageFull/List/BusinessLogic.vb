@@ -74,8 +74,9 @@ CType(.StockCageStockLocationNameFilterTextBox.Value, String)
           MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DispatchOrderStockLocation_StockCageFull\DispatchOrderStockLocation_StockCageFull.List\BusinessLogic.vb", "ExportToExcelButton_Click")
           MessageBoxHelper.ShowOK(ex.UserErrorMessage, False)
         Catch ex As Exception
-          ' Any other failure is only logged and shows no message.
+          ' Any other failure is logged and its message is shown.
           MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DispatchOrderStockLocation_StockCageFull\DispatchOrderStockLocation_StockCageFull.List\BusinessLogic.vb", "ExportToExcelButton_Click")
+          MessageBoxHelper.ShowOK(ex.Message, False)
         End Try
       End With
 
