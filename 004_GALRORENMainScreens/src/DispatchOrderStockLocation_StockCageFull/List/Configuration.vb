@@ -381,7 +381,7 @@ Public Class Configuration
         Dim nxtCtl As Control = Screen.GetNextControl(currentControl, isForward)
 
         If nxtCtl IsNot Nothing AndAlso Not nxtCtl.TabStop Then
-            Return GetNextControl(nxtCtl, True, currentIndex, limit)
+            Return GetNextControl(nxtCtl, isForward, currentIndex, limit)
         Else
             Return nxtCtl
         End If
