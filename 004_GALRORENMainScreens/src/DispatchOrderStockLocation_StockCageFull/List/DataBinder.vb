@@ -95,7 +95,7 @@ Public Class DataBinder
                         ' Keeps the error text from the first "*" onward. For example, "Save
                         ' failed *Name required" gives "*Name required", listed under
                         ' "StockCageStockLocationID: 42".
-                        errorsNotDisplayed.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.StockCageStockLocationID.ColumnName, ID, vbCrLf, If(String.Concat(warning.Substring(warning.IndexOf("*"c)), vbCrLf), "")))
+                        errorsNotDisplayed.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.StockCageStockLocationID.ColumnName, ID, vbCrLf, If(warning.IndexOf("*"c) >= 0, String.Concat(warning.Substring(warning.IndexOf("*"c)), vbCrLf), "")))
                      Else
                         ' If several rows share the ID, only the first one takes the error data.
                         Dim targetErrorRow As DataRow = targetErrorRowSet.ElementAtOrDefault(0)
@@ -169,6 +169,7 @@ Public Class DataBinder
 
             'Suppress the SelectedValueChanged events (to e.g. prevent SelectionChange events triggering)
             WFSV.IsSuppressEvents = True
+            Try
 
             ' The filters are blanked only on first load. Later refreshes keep the user's choices.
             If Not _cfg.IsInitialised Then
@@ -236,8 +237,10 @@ Public Class DataBinder
 
             End If
 
+            Finally
             'Reset (restore) the SelectedValueChanged event suppression flag 
             WFSV.IsSuppressEvents = False
+            End Try
 
             'Set the Filters button enabled status
             If Not _cfg.DataBinder.Filters_IsValid() Then
