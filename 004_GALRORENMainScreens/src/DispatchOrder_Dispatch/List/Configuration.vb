@@ -284,8 +284,8 @@ Public Class Configuration
 
         Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
         If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-            ' Skipped controls are followed forward, whatever isForward was.
-            Return GetNextControl(nextControl, True, currentIndex, limit)
+            ' Skipped controls are followed in the same direction as isForward.
+            Return GetNextControl(nextControl, isForward, currentIndex, limit)
         End If
 
         Return nextControl
