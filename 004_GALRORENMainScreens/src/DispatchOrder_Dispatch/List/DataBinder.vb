@@ -207,7 +207,7 @@ Public Class DataBinder
         Dim screenFields As Fields = _cfg.Fields
 
         ' Control value changes below must not raise filter or grid events until the filters are
-        ' fully set. Events are turned back on only after the spawn-parameter step.
+        ' fully set. Events are turned back on after the spawn-parameter step, or before a failed load is thrown.
         WFSV.IsSuppressEvents = True
 
 
@@ -232,6 +232,7 @@ Public Class DataBinder
         ' A failed client list load throws here. No Try block in this method catches it, so it
         ' goes back to the caller.
         If Not FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM.Success Then
+            WFSV.IsSuppressEvents = False
             Throw New ScreenDataException(FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM)
         End If
 
