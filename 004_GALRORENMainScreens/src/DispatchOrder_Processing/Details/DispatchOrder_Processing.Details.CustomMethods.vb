@@ -29,6 +29,7 @@ Public Class CustomMethods
       .LocationID = Nothing
       .LocationName = Nothing
       .IsWholeStockCage = False
+      .IsActive = False
       .PickedMovementCount = 0
       .TotalAssetCount = 0
 
