@@ -185,15 +185,15 @@ Public Class Configuration
     End Sub
     ''' <summary>
     ''' Skips controls without a tab stop by recursing. After limit steps, 50 by default, it returns
-    ''' Nothing, so a chain with no tab stops cannot recurse forever. Only the first step uses
-    ''' isForward; the later steps move forward.
+    ''' Nothing, so a chain with no tab stops cannot recurse forever. Every step moves in the
+    ''' direction given by isForward.
     ''' </summary>
     Friend Function GetNextControl(ByVal currentControl As System.Windows.Forms.Control, ByVal isForward As Boolean, Optional ByVal currentIndex As Integer = 0, Optional ByVal limit As Integer = 50) As System.Windows.Forms.Control
         currentIndex += 1
         If currentIndex > limit Then Return Nothing
         Dim nextControl As System.Windows.Forms.Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
         If Not nextControl Is Nothing AndAlso nextControl.TabStop = False Then
-            Return GetNextControl(currentControl:=nextControl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+            Return GetNextControl(currentControl:=nextControl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
         Else
             Return nextControl
         End If
