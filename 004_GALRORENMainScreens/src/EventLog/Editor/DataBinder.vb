@@ -61,7 +61,12 @@ Public Class DataBinder
 
 
             ' load screen data
-            LoadScreenData()
+            Try
+                LoadScreenData()
+            Catch
+                WFSV.IsSuppressEvents = False
+                Throw
+            End Try
 
             ' exit if screen invalid
             If _cfg.IsAbortAndClose Then
