@@ -265,7 +265,7 @@ Namespace ExcelImport_ClientAssetImport_TorviNo.Editor
 
             'If the control returned is a label then skip past it
             If ctl IsNot Nothing AndAlso ctl.TabStop = False Then
-                Return GetNextControl(currentControl:=ctl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+                Return GetNextControl(currentControl:=ctl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
             End If
 
             Return ctl
