@@ -325,7 +325,7 @@ Namespace ExcelImport_ClientSIMIMEI.Editor
             End If
             Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
             If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
-                Return GetNextControl(nextControl, True, currentIndex, limit)
+                Return GetNextControl(nextControl, isForward, currentIndex, limit)
             Else
                 Return nextControl
             End If
@@ -440,7 +440,12 @@ Namespace ExcelImport_ClientSIMIMEI.Editor
 
             ' can load either populated or new spawnparameter data.
             'This method sets SCREENDATA.CacheItem
-            LoadScreenData()
+            Try
+                LoadScreenData()
+            Catch
+                WFSV.IsSuppressEvents = False
+                Throw
+            End Try
 
             ' LoadScreenData may have raised AbortAndClose. In that case no cached row can be
             ' read, so population is skipped.
