@@ -250,7 +250,7 @@ Public Class Configuration
 
         Dim retVal As Control = Screen.GetNextControl(currentControl, isForward)
         If retVal IsNot Nothing AndAlso Not retVal.TabStop Then
-            retVal = GetNextControl(retVal, True, currentIndex, limit)
+            retVal = GetNextControl(retVal, isForward, currentIndex, limit)
         End If
 
         Return retVal
