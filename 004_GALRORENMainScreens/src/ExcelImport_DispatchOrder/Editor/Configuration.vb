@@ -339,7 +339,12 @@ Public Class DataBinder
 
       End If
 
-      LoadScreenData()
+      Try
+        LoadScreenData()
+      Catch
+        Settings.WFSV.IsSuppressEvents = False
+        Throw
+      End Try
       ' Event suppression is turned back off before leaving, so an abort does not leave events
       ' muted.
       If _cfg.IsAbortAndClose Then
