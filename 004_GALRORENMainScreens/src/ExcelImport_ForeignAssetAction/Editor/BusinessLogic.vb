@@ -324,7 +324,12 @@ Namespace ExcelImport_ForeignAssetAction.Editor
         End If
 
         ' LOAD DATA
-        LoadScreenData()
+        Try
+          LoadScreenData()
+        Catch
+          WFSV.IsSuppressEvents = False
+          Throw
+        End Try
         ' Events are turned back on before leaving early.
         If _cfg.IsAbortAndClose Then
           WFSV.IsSuppressEvents = False
