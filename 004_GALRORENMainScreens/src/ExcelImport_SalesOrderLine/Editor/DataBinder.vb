@@ -100,7 +100,12 @@ Public Class DataBinder
 
       ' LOAD SCREEN BLOCK 
       '-------------------------------------------------------------------------------------------------------------------------------------------------------
-      [LoadScreenData]()
+      Try
+        [LoadScreenData]()
+      Catch
+        WFSV.IsSuppressEvents = False
+        Throw
+      End Try
 
       ' Event suppression is turned back off before leaving, so an aborted load does not leave
       ' value-change events suppressed.
