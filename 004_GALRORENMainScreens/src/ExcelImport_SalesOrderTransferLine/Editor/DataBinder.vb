@@ -63,7 +63,12 @@ Namespace ExcelImport_SalesOrderTransferLine.Editor
         End If
 
         'No need to refresh BO's for Dialog Form..be carefull may overwrite the original .Select key
-        LoadScreenData()
+        Try
+          LoadScreenData()
+        Catch
+          WFSV.IsSuppressEvents = False
+          Throw
+        End Try
 
         ' Event suppression is turned off before leaving early so events are not left suppressed.
         If _cfg.IsAbortAndClose Then
