@@ -271,7 +271,7 @@ Namespace ExcelImport_ServiceContractItem.Editor
 			Else
 				Dim ctl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 				If ctl IsNot Nothing AndAlso Not ctl.TabStop Then
-					nextControl = GetNextControl(ctl, True, currentIndex, limit)
+					nextControl = GetNextControl(ctl, isForward, currentIndex, limit)
 				Else
 					nextControl = ctl
 				End If
