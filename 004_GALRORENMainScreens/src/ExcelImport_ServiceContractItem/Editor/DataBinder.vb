@@ -69,11 +69,11 @@ Namespace ExcelImport_ServiceContractItem.Editor
 
 
 				If .ServiceContractID.HasValue AndAlso Not _cfg.IsInitialised Then
-					.IsRemove = False
+					.IsRemove = _cfg.SpawnParameters.IsRemove
 				End If
 
-				' IsRemove is taken from the spawn parameters only when no contract is set;
-				' otherwise it stays False.
+				' IsRemove is taken from the spawn parameters on first load, whether or not a
+				' contract is set.
 				If Not .ServiceContractID.HasValue AndAlso Not _cfg.IsInitialised Then
 					.IsRemove = _cfg.SpawnParameters.IsRemove
 				End If
