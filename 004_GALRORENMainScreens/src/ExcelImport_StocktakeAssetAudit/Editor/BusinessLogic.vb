@@ -143,7 +143,7 @@ Public Class BusinessLogic
 			' AndAlso keeps the import from running unless Save is currently allowed.
 			If .MainSaveButton.ControlPermissions.CurrentPermissionType = PermissionType.Allow AndAlso _cfg.BusinessLogic.Main_PreSave_Action() Then
 				Select Case True
-					Case [continue]
+					Case [continue] AndAlso (_cfg.IsCloseOnSave OrElse Not _cfg.IsResetOnSave)
 						If _cfg.IsCloseOnSave Then
 							_cfg.DialogForm.DialogResult = DialogResult.OK
 						Else
