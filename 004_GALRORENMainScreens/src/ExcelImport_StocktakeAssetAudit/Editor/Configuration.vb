@@ -191,7 +191,7 @@ Public Class Configuration
 		If currentIndex > limit Then Return Nothing
 		Dim nextControl = CType(Screen.GetNextControl(ctl:=currentControl, forward:=isForward), Control)
 		If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
-			Return GetNextControl(currentControl:=nextControl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+			Return GetNextControl(currentControl:=nextControl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
 		End If
 		Return nextControl
 	End Function
