@@ -317,8 +317,8 @@ Namespace ExcelImport_UndoRepatAssetAction.Editor
 
         ''' <summary>
         ''' Walks past controls that are not tab stops one step at a time. It returns Nothing once
-        ''' more than limit steps (default 50) have been taken. Each step after the first passes
-        ''' isForward as True.
+        ''' more than limit steps (default 50) have been taken. Each step keeps the direction
+        ''' given by isForward.
         ''' </summary>
         Friend Function GetNextControl(ByVal currentControl As Windows.Forms.Control, ByVal isForward As Boolean, Optional ByVal currentIndex As Integer = 0, Optional ByVal limit As Integer = 50) As Windows.Forms.Control
 
@@ -332,7 +332,7 @@ Namespace ExcelImport_UndoRepatAssetAction.Editor
             Dim row As Windows.Forms.Control = CType(Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward), Windows.Forms.Control)
 
             If Not row Is Nothing AndAlso row.TabStop = False Then
-                Return GetNextControl(currentControl:=row, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+                Return GetNextControl(currentControl:=row, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
             Else
                 Return row
             End If
