@@ -101,7 +101,12 @@ Namespace ExcelImport_UndoRepatAssetAction.Editor
 
                 End If
 
-                LoadScreenData()
+                Try
+                    LoadScreenData()
+                Catch
+                    WFSV.IsSuppressEvents = False
+                    Throw
+                End Try
 
                 If _cfg.IsAbortAndClose Then
                     WFSV.IsSuppressEvents = False
