@@ -210,7 +210,7 @@ Public Class Configuration
         Else
             Dim nextControl As Control = Screen.GetNextControl(CType(currentControl, Control), isForward)
             If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-                Return Me.GetNextControl(nextControl, True, currentIndex, limit)
+                Return Me.GetNextControl(nextControl, isForward, currentIndex, limit)
             Else
                 Return nextControl
             End If
