@@ -247,7 +247,7 @@ Namespace FailureCategory.List
             ' Check if the control is a tabstop.
             If nextControl IsNot Nothing Then
                 If Not nextControl.TabStop Then
-                    nextControl = GetNextControl(nextControl, True, currentIndex, limit)
+                    nextControl = GetNextControl(nextControl, isForward, currentIndex, limit)
                 End If
             End If
 
