@@ -123,6 +123,7 @@ Namespace FailureCategory.List
                 ' Events are suppressed while filter values are reset and the combo is
                 ' repopulated, so the SelectedValueChanged and TextChanged handlers do not fire.
                 Settings.WFSV.IsSuppressEvents = True
+                Try
                 If Not _cfg.IsInitialised Then
                     .ServiceItemTypeIDFilterComboBox.SelectedValue = Nothing
                     .DBSearchTextFilterTextBox.Value = Nothing
@@ -135,7 +136,9 @@ Namespace FailureCategory.List
                                             Silos.ServiceItemType.Fields.SERVICEITEMTYPEID,
                                             Silos.ServiceItemType.Fields.SERVICEITEMTYPENAME)
 
-                Settings.WFSV.IsSuppressEvents = False
+                Finally
+                    Settings.WFSV.IsSuppressEvents = False
+                End Try
 
                 ' Filters_IsValid returns True for any filter state, so the filter button is
                 ' always set to ReadOnly here.
