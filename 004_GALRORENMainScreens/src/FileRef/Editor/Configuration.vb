@@ -300,7 +300,7 @@ Namespace FileRef.Editor
             ' Check if the control is a Tab Stop...and if not call again recursively
             If Not nextControl Is Nothing AndAlso Not nextControl.TabStop Then
 
-                Return GetNextControl(nextControl, True, currentIndex, limit)
+                Return GetNextControl(nextControl, isForward, currentIndex, limit)
 
             Else
                 ' Return next control
