@@ -358,7 +358,7 @@ Namespace ForeignAssetActionImport.Details
       ' Controls with TabStop False are skipped by recursing from them. A Nothing result stops the
       ' search at once.
       If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-        Return GetNextControl(nextControl, True, currentIndex, limit)
+        Return GetNextControl(nextControl, isForward, currentIndex, limit)
       End If
       Return nextControl
 
