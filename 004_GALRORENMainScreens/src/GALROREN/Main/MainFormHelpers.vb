@@ -79,7 +79,7 @@ Public Module MainFormHelpers
       If defaultFileExtension IsNot Nothing Then
         oDialog.DefaultExt = defaultFileExtension
       End If
-      oDialog.ShowDialog()
+      If oDialog.ShowDialog() <> DialogResult.OK Then Return Nothing
       'check for a slash, which indicates a folder has been picked
       If Not oDialog.FileName.Contains("\") Then Return Nothing
       Return oDialog.FileName
