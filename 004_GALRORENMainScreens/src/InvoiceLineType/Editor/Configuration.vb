@@ -247,7 +247,7 @@ Public Class Configuration
         Dim newCtl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
         If newCtl IsNot Nothing AndAlso Not newCtl.TabStop Then
-            Return GetNextControl(newCtl, True, currentIndex, limit)
+            Return GetNextControl(newCtl, isForward, currentIndex, limit)
         Else
             Return newCtl
         End If
