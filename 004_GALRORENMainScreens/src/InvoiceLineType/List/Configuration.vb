@@ -186,7 +186,7 @@ Namespace InvoiceLineType.List
 			Else
 				Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 				If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-					Return GetNextControl(nextControl, True, currentIndex, limit)
+					Return GetNextControl(nextControl, isForward, currentIndex, limit)
 				Else
 					Return nextControl
 				End If
