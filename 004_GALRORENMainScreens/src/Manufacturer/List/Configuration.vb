@@ -153,12 +153,12 @@ Namespace Manufacturer.List
                     My.Forms.MainForm.RefreshMenuItems()
                 End If
 
-                Fields.Tabs.ResumeDrawing()
             Catch ex As ScreenDataException
                 SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
             Catch ex As Exception
                 SetAbortAndClose(ex)
             Finally
+                Fields.Tabs.ResumeDrawing()
                 ' The binder's dirty flag is cleared and permissions recomputed before the error
                 ' is reported, so the main form's lock is re-evaluated.
                 If IsAbortAndClose AndAlso IsNotValidation Then
@@ -213,7 +213,7 @@ Namespace Manufacturer.List
             Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
             If (nextControl IsNot Nothing) AndAlso (Not nextControl.TabStop) Then
-                Return GetNextControl(nextControl, True, currentIndex, limit)
+                Return GetNextControl(nextControl, isForward, currentIndex, limit)
             Else
                 Return nextControl
             End If
