@@ -316,7 +316,7 @@ Namespace ManufacturerModel.List
             Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
             ' Controls with TabStop off are skipped by asking again from the skipped control.
             If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-                Return GetNextControl(currentControl:=nextControl, isForward:=True,
+                Return GetNextControl(currentControl:=nextControl, isForward:=isForward,
                                       currentIndex:=currentIndex, limit:=limit)
             End If
             Return nextControl
