@@ -178,6 +178,7 @@ Namespace ManufacturerModel.List
 			' Events are suppressed while the combos are repopulated, so selection changes made
 			' here do not trigger handlers.
 			WFSV.IsSuppressEvents = True
+			Try
 
 			' Filters are cleared only on the first load; later refreshes keep the user's
 			' selections.
@@ -214,7 +215,9 @@ Namespace ManufacturerModel.List
 				f.AssetModelIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Disabled
 			End If
 
-			WFSV.IsSuppressEvents = False
+			Finally
+				WFSV.IsSuppressEvents = False
+			End Try
 
 			' The filter button is shown only when at least one filter is selected.
 			If _cfg.DataBinder.Filters_IsValid() Then
