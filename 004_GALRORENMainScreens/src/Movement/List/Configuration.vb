@@ -259,7 +259,7 @@ Public Class Configuration
     'if tab stop is set to false this is most likely a panel, so we need to get the next control
     If nextControl IsNot Nothing Then
       If Not nextControl.TabStop Then
-        Return GetNextControl(currentControl:= nextControl, isForward:=True, currentIndex:= currentIndex, limit:= limit)
+        Return GetNextControl(currentControl:= nextControl, isForward:=isForward, currentIndex:= currentIndex, limit:= limit)
 
       Else
         Return nextControl
