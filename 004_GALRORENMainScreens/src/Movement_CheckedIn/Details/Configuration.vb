@@ -297,7 +297,7 @@ Namespace Movement_CheckedIn.Details
         Dim nextControl As Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
         If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-          Return GetNextControl(nextControl, True, currentIndex, limit)
+          Return GetNextControl(nextControl, isForward, currentIndex, limit)
         Else
           Return nextControl
         End If
