@@ -483,8 +483,8 @@ Namespace PickList.Details
             ' The grid gets only the column structure's type. What it can reach through that type
             ' is whatever the Shared properties hold, so every PickListItemGrid_Columns
             ' assignment, including GridDropdownButton, sits above this line. The key field passed
-            ' here is PickListItem_List.Fields.PICKLISTID.
-            Me.PickListItemGrid = New Grids.Grid("PickListItemGrid", GetType(PickListItemGrid_Columns), PickListItem_List.Fields.PICKLISTID, PermissionType.Write, False, False, True, False, False, False, "Transfer Lists", False, Nothing, Nothing, Nothing, False, False)
+            ' here is PickListItem_List.Fields.PICKLISTITEMID.
+            Me.PickListItemGrid = New Grids.Grid("PickListItemGrid", GetType(PickListItemGrid_Columns), PickListItem_List.Fields.PICKLISTITEMID, PermissionType.Write, False, False, True, False, False, False, "Transfer Lists", False, Nothing, Nothing, Nothing, False, False)
 
             '===========================================
             ' StockLocationMovement
