@@ -454,7 +454,7 @@ Public Class Configuration
     With Me.Screen
       Dim result As Control = .GetNextControl(currentControl, isForward)
       If result IsNot Nothing AndAlso result.TabStop = False Then
-        result = Me.GetNextControl(result, True, currentIndex, limit)
+        result = Me.GetNextControl(result, isForward, currentIndex, limit)
       End If
       Return result
     End With
