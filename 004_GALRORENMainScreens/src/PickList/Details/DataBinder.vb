@@ -354,11 +354,11 @@ Public Class DataBinder
             ' Copy back each changed row from the Grid Error Data Backup Table to the Grid Data Table.
             For Each rowError As DataRow In .PickListItemGrid.ErrorData.Rows
 
-              Dim pickListID As Integer? = rowError.Field(Of Integer?)(Fields.PickListItemGrid_Columns.PickListID.ColumnName)
+              Dim pickListItemID As Integer? = rowError.Field(Of Integer?)(Fields.PickListItemGrid_Columns.PickListItemID.ColumnName)
 
-              If pickListID IsNot Nothing Then
+              If pickListItemID IsNot Nothing Then
                 Dim rowDataFiltered = From row As DataRow In dataTable.Rows
-                                      Where row.Field(Of Integer?)(Fields.PickListItemGrid_Columns.PickListID.ColumnName) = pickListID
+                                      Where row.Field(Of Integer?)(Fields.PickListItemGrid_Columns.PickListItemID.ColumnName) = pickListItemID
                                       Select row
 
                 If Not rowDataFiltered.Any Then
@@ -366,7 +366,7 @@ Public Class DataBinder
                   ' Only the part of the error text from its first '*' onward is listed. The text
                   ' must not be null and must contain a '*', because IndexOf returns -1 otherwise
                   ' and Substring then throws.
-                  rowsAffected.Add(String.Format("{0}: {1}{2}{3}", Fields.PickListItemGrid_Columns.PickListID.ColumnName, pickListID, vbNewLine, errorText.Substring(errorText.IndexOf("*"c)) & vbNewLine))
+                  rowsAffected.Add(String.Format("{0}: {1}{2}{3}", Fields.PickListItemGrid_Columns.PickListItemID.ColumnName, pickListItemID, vbNewLine, errorText.Substring(errorText.IndexOf("*"c)) & vbNewLine))
 
                   Continue For
                 End If
@@ -379,7 +379,7 @@ Public Class DataBinder
                 rowToInsert.ItemArray = rowError.ItemArray
                 dataTable.Rows.InsertAt(rowToInsert, 0)
 
-              End If  'If pickListID IsNot Nothing 
+              End If  'If pickListItemID IsNot Nothing 
 
             Next  'rowError 
 
