@@ -106,8 +106,9 @@ Namespace PickList.List
                     WinForms.Helpers.MessageBoxHelper.ShowOK(excp.UserErrorMessage, False)
                     Exit Sub
                 Catch ex As Exception
-                    ' Any other exception is only logged; no message is shown.
+                    ' Any other exception is logged and its message is shown.
                     MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\PickList\PickList.List\BusinessLogic.vb", "ExportPickListListButton_Click")
+                    WinForms.Helpers.MessageBoxHelper.ShowOK(ex.Message, False)
                     Exit Sub
                 End Try
 
