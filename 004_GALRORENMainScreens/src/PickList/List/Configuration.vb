@@ -225,13 +225,13 @@ Namespace PickList.List
                 Else
                     App.MainForm.ExpandFilterPanel(IsContentShowing)
                 End If
-
-                Fields.Tabs.ResumeDrawing()
             Catch ex As ScreenDataException
                 SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, Nothing)
             Catch ex As Exception
                 SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing)
             Finally
+                If Fields IsNot Nothing AndAlso Fields.Tabs IsNot Nothing Then Fields.Tabs.ResumeDrawing()
+
                 ' Unlike Initialise, an abort is not reported as a critical error when
                 ' IsNotValidation is False.
                 If IsAbortAndClose AndAlso IsNotValidation Then
