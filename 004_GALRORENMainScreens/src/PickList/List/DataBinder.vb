@@ -147,6 +147,7 @@ Namespace PickList.List
             ' Change events are suppressed while combos are set in code, so their handlers do not
             ' react to these changes. They are turned back on after the last combo.
             Settings.WFSV.IsSuppressEvents = True
+            Try
 
             ' Filters are cleared only on the first load. Later calls keep what the user chose.
             If Not _cfg.IsInitialised Then
@@ -202,7 +203,9 @@ Namespace PickList.List
                 _f.ToStockLocationIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.ReadOnly
             End If
 
-            Settings.WFSV.IsSuppressEvents = False
+            Finally
+                Settings.WFSV.IsSuppressEvents = False
+            End Try
 
             ' The filter button is hidden unless the filters pass validation.
             If _cfg.DataBinder.Filters_IsValid Then
