@@ -38,6 +38,7 @@ Namespace PickListItem_Received.Editor
         ' Suppression must be cleared on every exit, which is why it is also reset before the
         ' early return below.
         RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = True
+        Try
 
         ' Default values for new record.
         If Not _cfg.IsInitialised Then
@@ -69,7 +70,9 @@ Namespace PickListItem_Received.Editor
           .ItemStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.PickListItem.Fields.ITEMSTOCKLOCATIONNAME, True)
         End If
 
-        RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+        Finally
+          RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+        End Try
 
         ' Values loaded here are not user edits, so the data starts clean.
         Me.IsDirty = False
