@@ -182,7 +182,7 @@ Namespace PickListItem_Unexpected.Editor
             If currentIndex > limit Then Return Nothing
             Dim ctl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
             If ctl IsNot Nothing AndAlso Not ctl.TabStop Then
-                Return GetNextControl(currentControl:=ctl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+                Return GetNextControl(currentControl:=ctl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
             Else
                 Return ctl
             End If
