@@ -337,7 +337,7 @@ Namespace RepatAssetAction.Details
 			Dim nextControl As Windows.Forms.Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 			If nextControl IsNot Nothing Then
 				If Not nextControl.TabStop() Then
-					Return GetNextControl(nextControl, True, currentIndex, limit)
+					Return GetNextControl(nextControl, isForward, currentIndex, limit)
 				Else
 					Return nextControl
 				End If
