@@ -66,7 +66,7 @@ Namespace RepatAssetAction.Details
 
             'Add message if removing owner
             If Not f.ClaimOwnershipYNAnswer_IsYes Then
-                message = String.Format("{0}This will remove {1} as the Suggested Owner for these Asset(s) and move them to the Industry List", vbNewLine, f.OwnerClientNameTextBox.Value)
+                message &= String.Format("{0}This will remove {1} as the Suggested Owner for these Asset(s) and move them to the Industry List", vbNewLine, f.OwnerClientNameTextBox.Value)
             End If
 
             ' Any answer other than Yes, including closing the box, cancels without touching data.
