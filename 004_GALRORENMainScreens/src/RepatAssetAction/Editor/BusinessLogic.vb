@@ -166,7 +166,7 @@ Namespace RepatAssetAction.Editor
 						.ActionTextTextBox.Value = Nothing
 					End If
 
-					If .ClaimOwnershipYNAnswer_IsYes Then
+					If Not .ClaimOwnershipYNAnswer_IsYes.HasValue Then
 						.ActionTextTextBox.Value = Nothing
 					End If
 
