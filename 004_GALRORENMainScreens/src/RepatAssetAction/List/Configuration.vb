@@ -336,7 +336,7 @@ Public Class Configuration
         Dim newControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
         If newControl IsNot Nothing AndAlso newControl.TabStop = False Then
-            Return GetNextControl(newControl, True, currentIndex, limit)
+            Return GetNextControl(newControl, isForward, currentIndex, limit)
         Else
             Return newControl
         End If
