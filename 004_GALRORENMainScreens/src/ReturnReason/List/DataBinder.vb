@@ -83,7 +83,7 @@ Namespace ReturnReason.List
               If Not rows.Any Then
                 'This data row no longer exists on the source grid, meaning that the grid must have been updated by another user, report it (should never really happen)
                 Dim s As String = errRow.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
-                errors.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.ReturnReasonID.ColumnName, __ReturnReasonID, vbCrLf, If(String.Concat(s.Substring(s.IndexOf("*"c)), vbCrLf), "")))
+                errors.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.ReturnReasonID.ColumnName, __ReturnReasonID, vbCrLf, If(s IsNot Nothing AndAlso s.IndexOf("*"c) >= 0, String.Concat(s.Substring(s.IndexOf("*"c)), vbCrLf), "")))
                 Continue For
               End If
 
