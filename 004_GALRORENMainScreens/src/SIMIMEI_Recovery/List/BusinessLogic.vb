@@ -49,6 +49,7 @@ Namespace SIMIMEI_Recovery.List
                     RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(cacheE.UserErrorMessage)
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex)
+                    RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(ex.Message)
                 End Try
 
             End With
