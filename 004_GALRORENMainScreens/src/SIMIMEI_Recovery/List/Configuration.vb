@@ -216,13 +216,12 @@ Public Class Configuration
         App.MainForm.ExpandFilterPanel(IsContentShowing)
       End If
 
-      Fields.Tabs.ResumeDrawing()
-
     Catch cex As ScreenDataException
       SetAbortAndClose(cex, cex.Message, cex.ParameterText, cex.UserErrorMessage, Nothing)
     Catch ex As Exception
       SetAbortAndClose(ex)
     Finally
+      If Fields IsNot Nothing AndAlso Fields.Tabs IsNot Nothing Then Fields.Tabs.ResumeDrawing()
 
       'Throw up an ABORT message asking if the user wants to save data before closing this screen
       If IsAbortAndClose Then
