@@ -149,6 +149,7 @@ Namespace SIMIMEI_Recovery.List
 
                 'Supress events so things like filter defaults do not trigger a filter change.
                 Settings.WFSV.IsSuppressEvents = True
+                Try
 
                 ' Filters are reset only on first initialisation, so later refreshes keep the
                 ' user's selections.
@@ -168,7 +169,9 @@ Namespace SIMIMEI_Recovery.List
                 .ConsignmentClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.ConsignmentClientID_CACHEITEM.Data, Client_SimpleList.Fields.CLIENTID, Client_SimpleList.Fields.CLIENTNAME)
 
 
-                Settings.WFSV.IsSuppressEvents = False
+                Finally
+                    Settings.WFSV.IsSuppressEvents = False
+                End Try
 
                 ' The filter button is enabled only when a client is chosen and any entered dates
                 ' fall within their pickers' ranges.
