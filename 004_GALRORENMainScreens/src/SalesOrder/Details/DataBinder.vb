@@ -668,7 +668,7 @@ Namespace SalesOrder.Details
                   ' Only the error text from the first '*' onward is listed. For example, "Save
                   ' failed * Quantity too low" is listed as "* Quantity too low", under the line
                   ' "SalesOrderLineID: 42".
-                  affectedRows.Add($"{Fields.SalesOrderLineGrid_Columns.SalesOrderLineID.ColumnName}: {id}{vbCrLf}{If(errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
+                  affectedRows.Add($"{Fields.SalesOrderLineGrid_Columns.SalesOrderLineID.ColumnName}: {id}{vbCrLf}{If(errorText.Substring(Math.Max(0, errorText.IndexOf("*"c))) & vbCrLf, "")}")
                 Else
                   Dim errorRowIndex As Integer = gridData.Rows.IndexOf(actualRows(0))
                   ' The error row's values replace the fetched values, so the user sees what they
@@ -791,7 +791,7 @@ Namespace SalesOrder.Details
                                  ).Select(Function(row) row)
                 If (actualRows.Any = False) Then
                   Dim errorText As String = errorRow.Field(Of String)(Fields.SalesOrderTransferLineGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
-                  affectedRows.Add($"{Fields.SalesOrderTransferLineGrid_Columns.TransferFromSalesOrderLineID.ColumnName}: {id}{vbCrLf}{If(errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
+                  affectedRows.Add($"{Fields.SalesOrderTransferLineGrid_Columns.TransferFromSalesOrderLineID.ColumnName}: {id}{vbCrLf}{If(errorText.Substring(Math.Max(0, errorText.IndexOf("*"c))) & vbCrLf, "")}")
                 Else
                   Dim errorRowIndex As Integer = gridData.Rows.IndexOf(actualRows(0))
                   gridData.Rows(errorRowIndex).ItemArray = errorRow.ItemArray
@@ -894,7 +894,7 @@ Namespace SalesOrder.Details
                                  ).Select(Function(row) row)
                 If (actualRows.Any = False) Then
                   Dim errorText As String = errorRow.Field(Of String)(Fields.StockLocation_DeliveryPalletGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
-                  affectedRows.Add($"{Fields.StockLocation_DeliveryPalletGrid_Columns.StockLocationID.ColumnName}: {id}{vbCrLf}{If(errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
+                  affectedRows.Add($"{Fields.StockLocation_DeliveryPalletGrid_Columns.StockLocationID.ColumnName}: {id}{vbCrLf}{If(errorText.Substring(Math.Max(0, errorText.IndexOf("*"c))) & vbCrLf, "")}")
                 Else
                   Dim errorRowIndex As Integer = gridData.Rows.IndexOf(actualRows(0))
                   gridData.Rows(errorRowIndex).ItemArray = errorRow.ItemArray
@@ -997,7 +997,7 @@ Namespace SalesOrder.Details
                                  ).Select(Function(row) row)
                 If (actualRows.Any = False) Then
                   Dim errorText As String = errorRow.Field(Of String)(Fields.SalesOrderAssetTypeGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
-                  affectedRows.Add($"{Fields.SalesOrderAssetTypeGrid_Columns.SalesOrderAssetTypeID.ColumnName}: {id}{vbCrLf}{If(errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
+                  affectedRows.Add($"{Fields.SalesOrderAssetTypeGrid_Columns.SalesOrderAssetTypeID.ColumnName}: {id}{vbCrLf}{If(errorText.Substring(Math.Max(0, errorText.IndexOf("*"c))) & vbCrLf, "")}")
                 Else
                   Dim errorRowIndex As Integer = gridData.Rows.IndexOf(actualRows(0))
                   gridData.Rows(errorRowIndex).ItemArray = errorRow.ItemArray
@@ -1099,7 +1099,7 @@ Namespace SalesOrder.Details
                                  ).Select(Function(row) row)
                 If (actualRows.Any = False) Then
                   Dim errorText As String = errorRow.Field(Of String)(Fields.SalesOrderFileGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
-                  affectedRows.Add($"{Fields.SalesOrderFileGrid_Columns.SalesOrderFileID.ColumnName}: {id}{vbCrLf}{If(errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
+                  affectedRows.Add($"{Fields.SalesOrderFileGrid_Columns.SalesOrderFileID.ColumnName}: {id}{vbCrLf}{If(errorText.Substring(Math.Max(0, errorText.IndexOf("*"c))) & vbCrLf, "")}")
                 Else
                   Dim errorRowIndex As Integer = gridData.Rows.IndexOf(actualRows(0))
                   gridData.Rows(errorRowIndex).ItemArray = errorRow.ItemArray
