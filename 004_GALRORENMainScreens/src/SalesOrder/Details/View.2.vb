@@ -167,11 +167,12 @@ Partial Public Class View
     ' before this line.
     Dim mainPanel As New RalnoRo.WinForms.Layout.Panels.Panel(sections)
 
-    ' Below 1150 by 447 the panel scrolls instead of squeezing its contents. The width covers the
-    ' two 500-wide columns plus 150 for the stretching column. If a column is widened or rows are
+    ' Below 1150 by 490 the panel scrolls instead of squeezing its contents. The width covers the
+    ' two 500-wide columns plus 150 for the stretching column. The height covers fifteen 29-pixel
+    ' rows plus 20 of padding and the 35-pixel button strip. If a column is widened or rows are
     ' added, this size has to grow with them, or the extra content will be squeezed instead of
     ' scrolled to.
-    mainPanel.AutoScrollMinSize = New System.Drawing.Size(1150, 447)
+    mainPanel.AutoScrollMinSize = New System.Drawing.Size(1150, 490)
     mainPanel.AutoScroll = True
 
     Return mainPanel
