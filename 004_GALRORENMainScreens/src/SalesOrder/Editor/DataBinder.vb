@@ -51,6 +51,7 @@ Namespace SalesOrder.Editor
         ' Events are suppressed so that setting values in code does not fire the change handlers.
         ' Every exit below must set this back to False.
         WFSV.IsSuppressEvents = True
+        Try
 
         ' Blank values are set only on the first creation. Later refreshes keep what is on screen,
         ' except the lists and the dependent values rebuilt below.
@@ -175,6 +176,10 @@ Namespace SalesOrder.Editor
         ' the invoice group caption is marked required.
         If Not .SalesOrderID.HasValue AndAlso .ClientInvoiceGroupTypeIDComboBox.SelectedValue IsNot Nothing Then .IsInvoiceGroup = CType(APSV.DataLayer.ClientInvoiceGroupType.Get(.ClientInvoiceGroupTypeIDComboBox.SelectedValue, False), CacheItem).GetSingleValue(Of Boolean)(Silos.ClientInvoiceGroupType.Fields.ISINVOICEGROUP, True)
         If .IsInvoiceGroup Then .ClientInvoiceGroupIDComboBox_Label.Caption = "Invoice Group: *" Else .ClientInvoiceGroupIDComboBox_Label.Caption = "Invoice Group: "
+        Catch
+          WFSV.IsSuppressEvents = False
+          Throw
+        End Try
 
       End With '// fields
 
