@@ -101,6 +101,7 @@ Namespace SalesOrder.List
 					Exit Sub
 				Catch ex As Exception
 					MainForm.LogCustomMethodException(ex)
+					MessageBoxHelper.ShowOK(ex.Message)
 					Exit Sub
 				End Try
 
