@@ -245,8 +245,6 @@ Namespace SalesOrder.List
                     App.MainForm.ExpandFilterPanel(IsContentShowing)
                 End If
 
-                Fields.Tabs.ResumeDrawing()
-
             Catch se As ScreenDataException
                 SetAbortAndClose(se, se.Message, se.ParameterText, se.UserErrorMessage, , , "Refresh")
             Catch ex As Exception
@@ -255,6 +253,7 @@ Namespace SalesOrder.List
                 ' Unlike Initialise, an abort here is only reported as critical when
                 ' IsNotValidation is also true.
                 If IsAbortAndClose AndAlso IsNotValidation Then MainForm.ScreenCriticalError(Me)
+                If Not Fields Is Nothing AndAlso Not Fields.Tabs Is Nothing Then Fields.Tabs.ResumeDrawing()
             End Try
 
         End Sub
@@ -296,7 +295,7 @@ Namespace SalesOrder.List
             If currentIndex > limit Then Return Nothing
             Dim nextControl As Control = Screen.GetNextControl(currentControl, isForward)
             If Not nextControl Is Nothing AndAlso Not nextControl.TabStop Then
-                Return GetNextControl(nextControl, True, currentIndex, limit)
+                Return GetNextControl(nextControl, isForward, currentIndex, limit)
             End If
             Return nextControl
         End Function
