@@ -48,8 +48,8 @@ Public Class DataBinder
                     ' On first load only, the preselected order's row is selected and its name is
                     ' shown in the search box.
                     If .SalesOrderID.HasValue AndAlso Not _cfg.IsInitialised Then
+                        .Grid.SelectRow(.SalesOrderID.Value)
                         If (.Grid.CurrentRow(False) Is Nothing) = False Then
-                            .Grid.SelectRow(.SalesOrderID.Value)
                             .SearchTextBox.Value = .Grid.CurrentRow(False).Value(.Grid_Columns.SalesOrderFullName)
                         Else
                             ' The preselected order is not in the results. The text is cleared and
