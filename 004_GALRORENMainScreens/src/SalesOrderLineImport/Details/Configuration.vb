@@ -210,12 +210,12 @@ Namespace SalesOrderLineImport.Details
                     My.Forms.MainForm.RefreshMenuItems()
                 End If
 
-                Fields.Tabs.ResumeDrawing()
             Catch ex As ScreenDataException
                 SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
             Catch otherException As Exception
                 SetAbortAndClose(otherException)
             Finally
+                Fields.Tabs.ResumeDrawing()
                 If IsAbortAndClose AndAlso IsNotValidation Then
                     My.Forms.MainForm.ScreenCriticalError(Me)
                 End If
@@ -262,7 +262,7 @@ Namespace SalesOrderLineImport.Details
             Dim nextcontrol As System.Windows.Forms.Control = Screen.GetNextControl(currentControl, isForward)
             If Not nextcontrol Is Nothing Then
                 If nextcontrol.TabStop = False Then
-                    Return GetNextControl(nextcontrol, True, currentIndex, limit)
+                    Return GetNextControl(nextcontrol, isForward, currentIndex, limit)
                 Else
                     Return nextcontrol
                 End If
