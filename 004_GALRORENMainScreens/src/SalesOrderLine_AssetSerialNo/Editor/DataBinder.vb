@@ -79,7 +79,7 @@ Namespace SalesOrderLine_AssetSerialNo.Editor
           If .SalesOrderLineID IsNot Nothing Then .AssetID = APSV.DataLayer.SalesOrderLine.Get(.SalesOrderLineID).GetSingleValue(Of Integer?)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ASSETID)
         End If
 
-        If .SalesOrderLineID Is Nothing Then
+        If .SalesOrderLineID IsNot Nothing Then
           If .SalesOrderLineID IsNot Nothing Then .AssetSerialNo = APSV.DataLayer.SalesOrderLine.Get(.SalesOrderLineID).GetSingleValue(Of String)(GALROREN.Common.DAL.Silos.SalesOrderLine.Fields.ASSETSERIALNO)
         End If
 
