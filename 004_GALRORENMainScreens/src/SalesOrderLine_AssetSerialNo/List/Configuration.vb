@@ -220,7 +220,7 @@ Namespace SalesOrderLine_AssetSerialNo.List
         End Sub
 
         ''' <summary>
-        ''' Skips forward past controls without TabStop. Each call increments currentIndex, so with
+        ''' Skips past controls without TabStop in the given direction. Each call increments currentIndex, so with
         ''' limit 50 the search returns Nothing after 50 lookups, which bounds the recursion. A
         ''' Nothing from the screen is returned as it is.
         ''' </summary>
@@ -232,7 +232,7 @@ Namespace SalesOrderLine_AssetSerialNo.List
                 'Returns the current panel that is displayed
                 Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
                 If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-                    Return GetNextControl(nextControl, True, currentIndex, limit)
+                    Return GetNextControl(nextControl, isForward, currentIndex, limit)
                 Else
                     Return nextControl
                 End If
