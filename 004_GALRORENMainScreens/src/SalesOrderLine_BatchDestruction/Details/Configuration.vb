@@ -310,13 +310,13 @@ Namespace SalesOrderLine_BatchDestruction.Details
                     App.MainForm.ExpandFilterPanel(IsContentShowing)
                 End If
 
-                Fields.Tabs.ResumeDrawing()
-
             Catch e As Structures.ScreenDataException
                 SetAbortAndClose(e, e.Message, e.ParameterText, e.UserErrorMessage)
             Catch ex As Exception
                 SetAbortAndClose(ex)
             Finally
+                Fields.Tabs.ResumeDrawing()
+
                 If IsAbortAndClose AndAlso IsNotValidation Then
                     MainForm.ScreenCriticalError(Me)
                 End If
