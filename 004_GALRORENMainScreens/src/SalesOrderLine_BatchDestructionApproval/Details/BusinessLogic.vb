@@ -1899,7 +1899,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
                     Success = False
                     ' Validation failures are shown to the user but not logged. Every other
                     ' failure is both logged and shown.
-                    If Not result.IsNotValidation Then
+                    If result.IsNotValidation Then
                         My.Forms.MainForm.LogScreenProcResultError(result, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrderLine_BatchDestructionApproval\SalesOrderLine_BatchDestructionApproval.Details\BusinessLogic.vb", NameOf(SalesOrderLine_ApproveAllForDestruction))
                     End If
 
