@@ -354,7 +354,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
 
             If Not (newControl Is Nothing) Then
                 If Not (newControl.TabStop) Then
-                    Return Me.GetNextControl(newControl, True, currentIndex, limit)
+                    Return Me.GetNextControl(newControl, isForward, currentIndex, limit)
                 End If
             End If
             Return newControl
