@@ -311,7 +311,7 @@ Public Class Configuration : Inherits RalnoRo.WinForms.Base.Configuration
 
     Dim result As  Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
     If result IsNot Nothing AndAlso Not result.TabStop Then
-      Return GetNextControl(currentControl:=result, isForward:=True, 
+      Return GetNextControl(currentControl:=result, isForward:=isForward, 
                             currentIndex:=currentIndex, limit:=limit)
     Else
       Return result
