@@ -62,15 +62,16 @@ Public Class CustomMethods
             End If
 
             If .AssetSerialNoTextBox.Value IsNot Nothing Then
-                ' The match lookup runs first and fills the type and model combos that the gas
-                ' regulator check below reads. The pre-check-in lookup then sets the return
-                ' reason.
-                Dim result = SetAssetMatchTypeID(.AssetSerialNoTextBox, e)
+                ' The pre-check-in lookup runs first and sets the return reason and work
+                ' requirement flag that the service contract and stock cage lookups read. The
+                ' match lookup then fills the type and model combos that the gas regulator check
+                ' below reads.
+                Dim result = GetAssetPreCheckIn(.AssetSerialNoTextBox, e)
                 If Not result.Success Then
                     Return result
                 End If
 
-                result = GetAssetPreCheckIn(.AssetSerialNoTextBox, e)
+                result = SetAssetMatchTypeID(.AssetSerialNoTextBox, e)
                 If Not result.Success Then
                     Return result
                 End If
