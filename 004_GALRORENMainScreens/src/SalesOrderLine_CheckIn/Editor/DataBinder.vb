@@ -51,6 +51,7 @@ Namespace SalesOrderLine_CheckIn.Editor
                 ' does not run its handler. Every way out of this method must set this back to
                 ' False, as the abort branch below does.
                 WFSV.IsSuppressEvents = True
+                Try
 
                 ' On the first pass every field and control is cleared. On later refreshes nothing
                 ' is cleared, so values not reassigned below keep what they held.
@@ -462,6 +463,10 @@ Namespace SalesOrderLine_CheckIn.Editor
                 ' screen is marked clean.
                 WFSV.IsSuppressEvents = False
                 Me.IsDirty = False
+                Catch
+                    WFSV.IsSuppressEvents = False
+                    Throw
+                End Try
             End With
 
         End Sub
