@@ -69,6 +69,7 @@ Partial Public Class BusinessLogic
 				Return
 			Catch ex As Exception
 				MainForm.LogCustomMethodException(ex)
+				MessageBoxHelper.ShowOK(ex.Message, False)
 				Return
 			End Try
 
