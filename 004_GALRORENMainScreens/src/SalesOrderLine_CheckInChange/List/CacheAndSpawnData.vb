@@ -24,9 +24,9 @@ Namespace SalesOrderLine_CheckInChange.List
     Module FILTER_PANEL_DATA
         Public Property ConsignmentClientID_CACHEITEM As DAL.Framework.CacheItem
         Public Function IsValid(ByVal fields As Fields) As Boolean
-            ' The cache is checked only when this combo box's permission is Remove. Any other
+            ' The cache is checked unless this combo box's permission is Remove. A Remove
             ' permission returns True without checking ConsignmentClientID_CACHEITEM.
-            If fields.ConsignmentClientIDFilterComboBox.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.Remove Then
+            If fields.ConsignmentClientIDFilterComboBox.ControlPermissions.CurrentPermissionType <> RalnoRo.WinForms.Security.PermissionType.Remove Then
                 If IsNothing(ConsignmentClientID_CACHEITEM) Then
                     Return False
                 End If
