@@ -263,7 +263,7 @@ Namespace SalesOrderLine_CheckInChange.List
 
       Dim ctl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
       If ctl IsNot Nothing AndAlso ctl.TabStop = False Then
-        Return GetNextControl(ctl, True, currentIndex, limit)
+        Return GetNextControl(ctl, isForward, currentIndex, limit)
       Else
         Return ctl
       End If
