@@ -134,7 +134,10 @@ Public Class CustomMethods
 
       ' Upload and Store the FileRefID for the Photos
       Dim uploadFileResult As Helpers.FileUploadHelperResult = Helpers.FileUploadHelper.UploadFile(result.FilePath, 4, .ConsignmentClientID, "Manual Asset Check In Photo")
-      If uploadFileResult.IsCriticalError Then Return New Structures.CustomMethodError(String.Format("{0} uploading the file, please try again.", "An error occurred while"))
+      If uploadFileResult.IsCriticalError Then
+        SetPhotoButtonRuntimePermission(False)
+        Return New Structures.CustomMethodError(String.Format("{0} uploading the file, please try again.", "An error occurred while"))
+      End If
 
       .FileRefID = uploadFileResult.FileRefID
       .HasCheckInPhotoCheckBox.IsChecked = True
