@@ -125,7 +125,8 @@ ContinueHere:
 							.ReverseRepairYNAnswerIDComboBox.SelectedValue = 5
 						End If
 
-						SetSuggestedStockLocationName(Nothing, Nothing)
+						Dim suggestResult As ICustomMethodResult = SetSuggestedStockLocationName(Nothing, Nothing)
+						If Not suggestResult.Success Then Return suggestResult
 
 						If Not .TrafficLightID Is Nothing Then
 							.AssetStatusNameTextBox.ForeColor = TrafficLightHelper.TrafficLightFGColour(.TrafficLightID)
