@@ -281,7 +281,7 @@ Namespace SalesOrderLine_Conveyor.List
 			End If
 			Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 			If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-				Return GetNextControl(nextControl, True, currentIndex, limit)
+				Return GetNextControl(nextControl, isForward, currentIndex, limit)
 			End If
 			Return nextControl
 		End Function
