@@ -125,6 +125,7 @@ Public Class DataBinder
         ' Events are suppressed while the filter combos are reset and reloaded, so their change
         ' handlers do not run.
         WFSV.IsSuppressEvents = True
+        Try
 
         ' Filters are cleared only before initialisation. Later calls keep the user's selections.
         If Not _cfg.IsInitialised Then
@@ -157,7 +158,9 @@ Public Class DataBinder
             fld.AssetModelIDFilterComboBox.ControlPermissions.DependencyPermissionType = PermissionType.Visible
         End If
 
+        Finally
         WFSV.IsSuppressEvents = False
+        End Try
         If _cfg.DataBinder.Filters_IsValid() Then
             fld.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.ReadOnly
         Else
