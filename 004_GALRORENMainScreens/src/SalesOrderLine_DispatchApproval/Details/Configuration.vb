@@ -361,7 +361,7 @@ Namespace SalesOrderLine_DispatchApproval.Details
             ' panel id.
             Dim nextControl As Control = Screen.GetNextControl(currentControl, isForward)
             If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-                Return GetNextControl(nextControl, True, currentIndex, limit)
+                Return GetNextControl(nextControl, isForward, currentIndex, limit)
             Else
                 Return nextControl
             End If
