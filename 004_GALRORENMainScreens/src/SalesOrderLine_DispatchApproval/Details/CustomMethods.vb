@@ -242,8 +242,10 @@ Namespace SalesOrderLine_DispatchApproval.Details
             End If
 
             ' The approved count is the number of rows in the grid data, or the selected rows, not
-            ' a count returned by the save. Failures are added from the grid's ErrorCount.
-            Dim msg = String.Format("{0} Asset(s) have been approved for dispatch.", data.Rows.Count)
+            ' a count returned by the save, less the grid's ErrorCount when the grid reports errors.
+            Dim approvedCount = data.Rows.Count
+            If cfg.SalesOrderLine_DispatchApprovalGrid.HasError Then approvedCount -= cfg.SalesOrderLine_DispatchApprovalGrid.ErrorCount
+            Dim msg = String.Format("{0} Asset(s) have been approved for dispatch.", approvedCount)
 
             ' The failure line is only added when the grid reports errors.
             If cfg.SalesOrderLine_DispatchApprovalGrid.HasError Then msg += $"{vbCrLf}{vbCrLf}{cfg.SalesOrderLine_DispatchApprovalGrid.ErrorCount} Asset(s) failed to be approved for dispatch"
