@@ -167,8 +167,8 @@ Namespace Asset.List
 #Region "Custom Action Methods"
 
 		''' <summary>
-		''' Unlike the other handlers, a failure here is only logged and the screen stays open. A
-		''' message box is shown only when the custom method returns a message.
+		''' Unlike the other handlers, a failure here is logged and shown, and the screen stays
+		''' open. A message box also shows any message the custom method returns.
 		''' </summary>
 		Public Sub ExportAssetsReportButton_Click(ByVal sender As Object,
 		                                          ByVal e As EventArgs)
@@ -184,6 +184,7 @@ Namespace Asset.List
 				' This is logged under this file and method name, and the screen is not marked to
 				' abort.
 				MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\Asset\Asset.List\BusinessLogic.vb", "ExportAssetsReportButton_Click")
+				MessageBoxHelper.ShowOK(ex.Message)
 			End Try
 
 		End Sub

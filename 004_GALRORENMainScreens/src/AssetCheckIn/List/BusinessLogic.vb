@@ -76,8 +76,9 @@ Public Class BusinessLogic
         Exit Sub
 
       Catch ex As Exception
-        ' Other exceptions are logged but no message is shown to the user.
+        ' Other exceptions are logged, and their message is shown to the user.
         MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\AssetCheckIn\AssetCheckIn.List\BusinessLogic.vb", "ExportReportButton_Click")
+        MessageBoxHelper.ShowOK(ex.Message)
 
         Exit Sub
       End Try

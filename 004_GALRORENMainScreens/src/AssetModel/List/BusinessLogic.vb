@@ -40,8 +40,9 @@ Public Class BusinessLogic
                 MessageBoxHelper.ShowOK(CacheItemException.UserErrorMessage, False)
                 Exit Sub
             Catch ex As Exception
-                ' Other errors are only logged, and the user sees no message.
+                ' Other errors are logged, and the user sees their message.
                 MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\AssetModel\AssetModel.List\BusinessLogic.vb", "ExportToExcelButton_Click")
+                MessageBoxHelper.ShowOK(ex.Message)
                 Exit Sub
             End Try
         End With

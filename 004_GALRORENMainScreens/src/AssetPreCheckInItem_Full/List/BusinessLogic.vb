@@ -76,8 +76,9 @@ Namespace AssetPreCheckInItem_Full.List
 					MainForm.LogCustomMethodException(ex)
 					MessageBoxHelper.ShowOK(ex.UserErrorMessage)
 				Catch ex As Exception
-					' Other exceptions are logged only; the user sees no message.
+					' Other exceptions are logged; the user sees their message.
 					MainForm.LogCustomMethodException(ex)
+					MessageBoxHelper.ShowOK(ex.Message)
 				End Try
 
 			End With

@@ -66,9 +66,10 @@ Namespace AssetServiceItem_CodeAndFailure.List
                         End If
                         
                       Catch ex As Exception
-                          ' Unlike the other handlers, a failure here is only logged and the
-                          ' screen stays open.
+                          ' Unlike the other handlers, a failure here is logged and shown, and
+                          ' the screen stays open.
                           MainForm.LogCustomMethodException(ex)
+                          MessageBoxHelper.ShowOK(ex.Message)
                       End Try
 
            End Sub

@@ -73,6 +73,7 @@ Public Class BusinessLogic
 			Catch ex As Exception
 
 				MainForm.LogCustomMethodException(ex)
+				MessageBoxHelper.ShowOK(ex.Message)
 
 			End Try
 

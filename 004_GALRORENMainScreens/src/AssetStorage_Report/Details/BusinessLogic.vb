@@ -53,14 +53,15 @@ Namespace AssetStorage_Report.Details
     Public Sub ExportAssetStorageButton_Click(sender As Object, e As EventArgs)
       With _cfg.Fields
         Try
-          ' The export is handed to the custom method. Its exceptions are logged rather than
-          ' aborting the screen, and a message is shown only when the result carries one.
+          ' The export is handed to the custom method. Its exceptions are logged and shown rather
+          ' than aborting the screen, and the result's message is shown when it carries one.
           _cfg.CustomMethodResult = _cfg.CustomMethods.ExportAssetStorageButton_Click(sender, e)
           If _cfg.CustomMethodResult.HasMessage Then
             MessageBoxHelper.ShowOK(_cfg.CustomMethodResult.UserMessage)
           End If
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
         End Try
       End With
     End Sub
@@ -74,6 +75,7 @@ Namespace AssetStorage_Report.Details
           End If
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
         End Try
       End With
     End Sub

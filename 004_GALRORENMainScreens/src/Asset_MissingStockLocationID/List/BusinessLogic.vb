@@ -44,6 +44,7 @@ Public Class BusinessLogic
                 Return
             Catch ex As Exception
                 MainForm.LogCustomMethodException(ex)
+                MessageBoxHelper.ShowOK(ex.Message)
                 Return
             End Try
         End With

@@ -134,8 +134,9 @@ Namespace ClientAssetImport_TorviNo.Details
                 MainForm.LogCustomMethodException(ex)
                 MessageBoxHelper.ShowOK(ex.UserErrorMessage)
             Catch ex As Exception
-                ' Other export failures are logged only, and the user gets no message.
+                ' Other export failures are logged, and the user gets their message.
                 MainForm.LogCustomMethodException(ex)
+                MessageBoxHelper.ShowOK(ex.Message)
             End Try
         End Sub
 

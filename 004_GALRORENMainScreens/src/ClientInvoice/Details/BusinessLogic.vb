@@ -159,6 +159,7 @@ Namespace ClientInvoice.Details
                     Return
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ClientInvoice\ClientInvoice.Details\BusinessLogic.vb", "ClientInvoiceSummaryLine_ExportClientInvoiceSummaryLineButton_Click")
+                    MessageBoxHelper.ShowOK(ex.Message)
                     Return
                 End Try
             End With

@@ -129,7 +129,8 @@ Namespace ClientInvoice.List
                     Exit Sub
                 Catch ex As System.Exception
                     MainForm.LogCustomMethodException(ex)
-                    Exit Sub 'Show Nothing
+                    MessageBoxHelper.ShowOK(ex.Message)
+                    Exit Sub 'Message Shown
                 End Try
             End With
         End Sub

@@ -68,13 +68,14 @@ Namespace ClientInvoiceLine.List
                     If Not rh.OpenAsExcel() Then MessageBoxHelper.ShowOK(rh.ErrorMessage)
                 Catch cti As CacheItemException
                     ' A CacheItemException is logged and its user message shown. Any other
-                    ' exception is only logged, with no message. Unlike the filter handlers, an
+                    ' exception is logged and its message shown. Unlike the filter handlers, an
                     ' export failure never aborts and closes the screen.
                     MainForm.LogCustomMethodException(cti)
                     MessageBoxHelper.ShowOK(cti.UserErrorMessage)
                     Return
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex)
+                    MessageBoxHelper.ShowOK(ex.Message)
                     Return
                 End Try
             End With

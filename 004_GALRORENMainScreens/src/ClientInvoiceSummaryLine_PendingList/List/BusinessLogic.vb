@@ -54,6 +54,7 @@ Public Class BusinessLogic
 
             Catch ex As Exception
                 MainForm.LogCustomMethodException(ex)
+                MessageBoxHelper.ShowOK(ex.Message)
                 Exit Sub
 
             End Try

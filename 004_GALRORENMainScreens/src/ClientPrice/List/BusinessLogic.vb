@@ -126,6 +126,7 @@ Namespace ClientPrice.List
                     Exit Sub
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex)
+                    MessageBoxHelper.ShowOK(ex.Message)
                     Exit Sub
                 End Try
             End With

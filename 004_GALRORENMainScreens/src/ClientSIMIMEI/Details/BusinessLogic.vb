@@ -94,6 +94,7 @@ Namespace ClientSIMIMEI.Details
 				Return
 			Catch ex As Exception
 				MainForm.LogCustomMethodException(ex)
+				MessageBoxHelper.ShowOK(ex.Message)
 				Return
 			End Try
 		End Sub

@@ -567,6 +567,7 @@ Namespace DBUser.List
                     Exit Sub
                 Catch ex As System.Exception
                     MainForm.LogCustomMethodException(ex)
+                    MessageBoxHelper.ShowOK(ex.Message)
                     Exit Sub
                 End Try
             End With

@@ -85,6 +85,7 @@ Public Class BusinessLogic
 			MessageBoxHelper.ShowOK(ex.UserErrorMessage, False)
 		Catch ex As Exception
 			MainForm.LogCustomMethodException(ex)
+			MessageBoxHelper.ShowOK(ex.Message)
 		End Try
 
 	End Sub

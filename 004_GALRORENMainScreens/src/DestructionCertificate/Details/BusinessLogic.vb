@@ -58,6 +58,7 @@ Namespace DestructionCertificate.Details
         RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(ex.UserErrorMessage, False)
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DestructionCertificate\DestructionCertificate.Details\BusinessLogic.vb", "ExportDestructionCertificateButton_Click")
+        MessageBoxHelper.ShowOK(ex.Message)
       End Try
     End Sub
 
@@ -75,6 +76,7 @@ Namespace DestructionCertificate.Details
         RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(ex.UserErrorMessage, False)
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DestructionCertificate\DestructionCertificate.Details\BusinessLogic.vb", "ExportAssetsDestroyedButton_Click")
+        MessageBoxHelper.ShowOK(ex.Message)
       End Try
     End Sub
 

@@ -62,7 +62,7 @@ Namespace DispatchLoad.Details
       With _cfg.Fields
         Try
           ' The export title includes the load number. A CacheItemException shows its user
-          ' message. Other exceptions are logged only, with no message to the user.
+          ' message. Other exceptions are logged, and their message is shown to the user.
           Dim reportHelper As New ReportHelper(New GALROREN.Common.Reports.DispatchLoad_StockLocationDispatchPallet.Excel.Report(String.Format("Dispatch Load - {0} - Pallets", _cfg.Fields.DispatchLoadNoTextTextBox.Value), .DispatchLoadID))
 
           If Not reportHelper.OpenAsExcel() Then
@@ -75,6 +75,7 @@ Namespace DispatchLoad.Details
 
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
 
         End Try
 
@@ -98,6 +99,7 @@ Namespace DispatchLoad.Details
 
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
 
         End Try
 

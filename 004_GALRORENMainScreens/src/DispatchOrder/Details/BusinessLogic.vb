@@ -246,6 +246,7 @@ Namespace DispatchOrder.Details
                     Exit Sub
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DispatchOrder\DispatchOrder.Details\BusinessLogic.vb", "ExportDispatchOrderReportButton_Click")
+                    MessageBoxHelper.ShowOK(ex.Message)
                     Exit Sub
                 End Try
             End With
@@ -297,6 +298,7 @@ Namespace DispatchOrder.Details
                     Exit Sub
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DispatchOrder\DispatchOrder.Details\BusinessLogic.vb", "SalesOrderLine_ExportDispatchOrder_AssetButton_Click")
+                    MessageBoxHelper.ShowOK(ex.Message)
                     Exit Sub
                 End Try
             End With
@@ -317,6 +319,7 @@ Namespace DispatchOrder.Details
                     Exit Sub
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DispatchOrder\DispatchOrder.Details\BusinessLogic.vb", "DispatchOrderStockLocation_StockCage_ExportDispatchOrderStockLocation_StockCageReportButton_Click")
+                    MessageBoxHelper.ShowOK(ex.Message)
                     Exit Sub
                 End Try
             End With
@@ -356,6 +359,7 @@ Namespace DispatchOrder.Details
                     Exit Sub
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\DispatchOrder\DispatchOrder.Details\BusinessLogic.vb", "StockLocation_DispatchPallet_ExportDispatchPalletsToExcelButton_Click")
+                    MessageBoxHelper.ShowOK(ex.Message)
                     Exit Sub
                 End Try
             End With

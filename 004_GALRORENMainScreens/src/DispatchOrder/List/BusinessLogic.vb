@@ -137,9 +137,10 @@ Namespace DispatchOrder.List
                     MainForm.LogCustomMethodException(ex1)
                     MessageBoxHelper.ShowOK(ex1.UserErrorMessage)
                 Catch ex2 As Exception
-                    ' Any other failure is only logged. The user sees no message and the screen
+                    ' Any other failure is logged. The user sees its message and the screen
                     ' stays open.
                     MainForm.LogCustomMethodException(ex2)
+                    MessageBoxHelper.ShowOK(ex2.Message)
                 End Try
 
             End With

@@ -140,6 +140,7 @@ Public Class BusinessLogic
         Exit Sub
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex)
+        MessageBoxHelper.ShowOK(ex.Message)
         Exit Sub
       End Try
       

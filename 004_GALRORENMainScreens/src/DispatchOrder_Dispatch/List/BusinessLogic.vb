@@ -60,6 +60,7 @@ Namespace DispatchOrder_Dispatch.List
           Return
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
           Return
         End Try
       End With

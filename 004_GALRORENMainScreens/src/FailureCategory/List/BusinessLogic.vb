@@ -120,8 +120,8 @@ Public Class BusinessLogic
                     New Report(.ServiceItemTypeIDFilterComboBox.SelectedValue, .DBSearchTextFilterTextBox.Value)
                 )
 
-                ' A False result reports the helper's own message. Exceptions are logged, and only
-                ' a CacheItemException also shows a message to the user.
+                ' A False result reports the helper's own message. Exceptions are logged, and each
+                ' also shows a message to the user.
                 If Not objReportHelper.OpenAsExcel Then
                     RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(objReportHelper.ErrorMessage, False)
                 End If
@@ -131,6 +131,7 @@ Public Class BusinessLogic
                 Exit Sub
             Catch objException As Exception
                 MainForm.LogCustomMethodException(objException)
+                MessageBoxHelper.ShowOK(objException.Message)
                 Exit Sub
             End Try
 

@@ -100,6 +100,7 @@ Public Class BusinessLogic
             MessageBoxHelper.ShowOK(ex.UserErrorMessage)
         Catch ex As Exception
             MainForm.LogCustomMethodException(ex)
+            MessageBoxHelper.ShowOK(ex.Message)
         End Try
     End Sub
 

@@ -12,7 +12,7 @@ Namespace InvoiceLineType.List
 		''' <summary>
 		''' Failures from the report helper come back through OpenAsExcel returning False, not as an
 		''' exception. CacheItemException is caught first so the user sees its UserErrorMessage. Any
-		''' other exception is only logged and shows no message.
+		''' other exception is logged and shows its Message.
 		''' </summary>
 		Public Sub ExportToExcelButton_Click(sender As System.Object, e As System.EventArgs)
 			With _cfg.Fields
@@ -24,6 +24,7 @@ Namespace InvoiceLineType.List
 					RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(cie.UserErrorMessage)
 				Catch ex As Exception
 					MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\InvoiceLineType\InvoiceLineType.List\BusinessLogic.vb")
+					MessageBoxHelper.ShowOK(ex.Message)
 				End Try
 			End With
 		End Sub

@@ -25,7 +25,7 @@ Namespace Movement.List
 
         Public Sub ExportMovementReportButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
             Try
-                ' A failed export is logged and leaves the screen open.
+                ' A failed export is logged and shown, and leaves the screen open.
                 _cfg.CustomMethodResult = _cfg.CustomMethods.ExportMovementReportButton_Click(sender, e)
 
                 If _cfg.CustomMethodResult.HasMessage Then
@@ -34,6 +34,7 @@ Namespace Movement.List
 
             Catch ex As Exception
                 MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\Movement\Movement.List\BusinessLogic.vb", "ExportMovementReportButton_Click")
+                MessageBoxHelper.ShowOK(ex.Message)
             End Try
         End Sub
 

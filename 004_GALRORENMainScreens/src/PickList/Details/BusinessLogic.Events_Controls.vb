@@ -245,12 +245,13 @@ Namespace PickList.Details
           MessageBoxHelper.ShowOK(excelReportHelper.ErrorMessage, False)
         End If
       Catch ce As CacheItemException
-        ' A cache failure is logged and its user message is shown. Any other exception is only
-        ' logged.
+        ' A cache failure is logged and its user message is shown. Any other exception is logged
+        ' and its message shown.
         MainForm.LogCustomMethodException(ce)
         MessageBoxHelper.ShowOK(ce.UserErrorMessage, False)
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex)
+        MessageBoxHelper.ShowOK(ex.Message)
       End Try
       '###UC_CUSTOM - 13777665-2e36-4cd7-9dd5-250342356589 - Stop
     End Sub

@@ -122,12 +122,13 @@ Namespace RepatAssetAction.Details
                 End If
             Catch ex As CacheItemException
                 ' A CacheItemException has a message meant for the user, so it is both logged and
-                ' shown. Other exceptions are only logged.
+                ' shown. Other exceptions are logged and their message shown.
                 MainForm.LogCustomMethodException(ex)
                 MessageBoxHelper.ShowOK(ex.UserErrorMessage, False)
                 Exit Sub
             Catch ex As Exception
                 MainForm.LogCustomMethodException(ex)
+                MessageBoxHelper.ShowOK(ex.Message)
                 Exit Sub
             End Try
         End Sub

@@ -448,6 +448,7 @@ Namespace SalesOrder.Details
         Exit Sub
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrder\SalesOrder.Details\BusinessLogic.vb", "SalesOrderLine_ExportSalesOrder_ConfirmationButton_Click")
+        MessageBoxHelper.ShowOK(ex.Message)
         Exit Sub
       End Try
 
@@ -499,6 +500,7 @@ Namespace SalesOrder.Details
         Exit Sub
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrder\SalesOrder.Details\BusinessLogic.vb", "SalesOrderTransferLine_ExportSalesOrderTransferLineButton_Click")
+        MessageBoxHelper.ShowOK(ex.Message)
         Exit Sub
       End Try
 
@@ -638,6 +640,7 @@ Namespace SalesOrder.Details
         Exit Sub
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrder\SalesOrder.Details\BusinessLogic.vb", "AuditTrail_ExportSalesOrder_RepatriationButton_Click")
+        MessageBoxHelper.ShowOK(ex.Message)
         Exit Sub
       End Try
 
@@ -662,6 +665,7 @@ Namespace SalesOrder.Details
         Exit Sub
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrder\SalesOrder.Details\BusinessLogic.vb", "AuditTrail_ExportSalesOrder_TriageOriginatorButton_Click")
+        MessageBoxHelper.ShowOK(ex.Message)
         Exit Sub
       End Try
 

@@ -319,6 +319,7 @@ Namespace SalesOrderLineImport.Details
         Catch ex As Exception
 
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
 
         End Try
 

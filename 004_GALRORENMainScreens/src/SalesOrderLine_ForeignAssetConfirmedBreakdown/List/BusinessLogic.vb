@@ -37,12 +37,13 @@ Public Class BusinessLogic
                 End If
             Catch ex As Common.Structures.CacheItemException
                 ' A cache failure carries a message meant for the user. Any other exception is
-                ' only logged.
+                ' logged and its message shown.
                 MainForm.LogCustomMethodException(ex)
                 WinForms.Helpers.MessageBoxHelper.ShowOK(ex.UserErrorMessage, False)
                 Exit Sub
             Catch ex As Exception
                 MainForm.LogCustomMethodException(ex)
+                MessageBoxHelper.ShowOK(ex.Message)
                 Exit Sub
             End Try
         End With

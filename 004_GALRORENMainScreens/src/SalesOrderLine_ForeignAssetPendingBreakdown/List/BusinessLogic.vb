@@ -57,12 +57,13 @@ Namespace SalesOrderLine_ForeignAssetPendingBreakdown.List
 						MessageBoxHelper.ShowOK(report.ErrorMessage)
 					End If
 				Catch ex As CacheItemException
-					' Only CacheItemException shows a message to the user. Any other exception is
-					' logged and the export just does nothing.
+					' CacheItemException shows its user message. Any other exception is logged and
+					' shows its own message.
 					MainForm.LogCustomMethodException(ex)
 					MessageBoxHelper.ShowOK(ex.UserErrorMessage)
 				Catch ex As Exception
 					MainForm.LogCustomMethodException(ex)
+					MessageBoxHelper.ShowOK(ex.Message)
 				End Try
 			End With
 		End Sub

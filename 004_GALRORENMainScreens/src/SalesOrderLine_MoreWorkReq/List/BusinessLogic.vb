@@ -90,8 +90,9 @@ Namespace SalesOrderLine_MoreWorkReq.List
 
       Catch ex As Exception
 
-        ' Other exceptions are only logged, so the user sees no message.
+        ' Other exceptions are logged, and the user sees their message.
         MainForm.LogCustomMethodException(ex)
+        MessageBoxHelper.ShowOK(ex.Message)
         Return
 
       End Try

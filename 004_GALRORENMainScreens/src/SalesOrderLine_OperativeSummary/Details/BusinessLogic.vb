@@ -2,7 +2,7 @@ Namespace SalesOrderLine_OperativeSummary.Details
     ''' <summary>
     ''' Screen logic for the operative summary. Filter-panel handlers and KeyDown catch every
     ''' exception into SetAbortAndClose, and their Finally blocks raise ScreenCriticalError. Export
-    ''' handlers only log custom-method exceptions, so the screen stays open.
+    ''' handlers log and show custom-method exceptions, so the screen stays open.
     ''' </summary>
     Public Class BusinessLogic
 
@@ -29,8 +29,8 @@ Namespace SalesOrderLine_OperativeSummary.Details
         End Sub
 
         ''' <summary>
-        ''' The export is done entirely by the custom method. A message box appears only when the
-        ''' result carries a message. An exception is logged and leaves the screen open.
+        ''' The export is done entirely by the custom method. A message box appears when the
+        ''' result carries a message. An exception is logged, shown and leaves the screen open.
         ''' </summary>
         Public Sub ExportSalesOrderLine_OperativeSummaryTotalButton_Click(ByVal sender As Object, ByVal e As EventArgs)
 
@@ -46,12 +46,13 @@ Namespace SalesOrderLine_OperativeSummary.Details
 
             Catch ex As Exception
                 MainForm.LogCustomMethodException(ex)
+                MessageBoxHelper.ShowOK(ex.Message)
             End Try
 
         End Sub
 
         ''' <summary>
-        ''' Same pattern as the total export: delegate, show any message, log any exception.
+        ''' Same pattern as the total export: delegate, show any message, log and show exceptions.
         ''' </summary>
         Public Sub ExportSalesOrderLine_OperativeSummarySubTotalButton_Click(ByVal sender As Object, ByVal e As EventArgs)
 
@@ -67,12 +68,13 @@ Namespace SalesOrderLine_OperativeSummary.Details
 
             Catch ex As Exception
                 MainForm.LogCustomMethodException(ex)
+                MessageBoxHelper.ShowOK(ex.Message)
             End Try
 
         End Sub
 
         ''' <summary>
-        ''' Same pattern as the other exports: delegate, show any message, log any exception.
+        ''' Same pattern as the other exports: delegate, show any message, log and show exceptions.
         ''' </summary>
         Public Sub ExportSalesOrderLine_OperativeProcessingButton_Click(ByVal sender As Object, ByVal e As EventArgs)
 
@@ -88,6 +90,7 @@ Namespace SalesOrderLine_OperativeSummary.Details
 
             Catch ex As Exception
                 MainForm.LogCustomMethodException(ex)
+                MessageBoxHelper.ShowOK(ex.Message)
             End Try
 
         End Sub

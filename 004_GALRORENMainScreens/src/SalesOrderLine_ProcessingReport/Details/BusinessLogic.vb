@@ -41,8 +41,8 @@ Namespace SalesOrderLine_ProcessingReport.Details
     End Sub
 
     ''' <summary>
-    ''' Export work is delegated to the custom methods. Failures are logged but do not close the
-    ''' screen, unlike the filter handlers. A message is shown only when the result carries one.
+    ''' Export work is delegated to the custom methods. Failures are logged and shown but do not
+    ''' close the screen, unlike the filter handlers. The result's message is shown if it has one.
     ''' </summary>
     Public Sub ExportSalesOrderLine_ProcessingButton_Click(ByVal sender As Object, ByVal e As EventArgs)
       With _cfg.Fields
@@ -54,6 +54,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
           End If
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
         End Try
       End With
     End Sub
@@ -68,6 +69,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
           End If
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
         End Try
       End With
     End Sub
@@ -82,6 +84,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
           End If
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
         End Try
       End With
     End Sub
@@ -96,6 +99,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
           End If
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
         End Try
       End With
     End Sub
@@ -110,6 +114,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
           End If
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
         End Try
       End With
     End Sub
@@ -124,6 +129,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
           End If
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
         End Try
       End With
     End Sub
@@ -138,6 +144,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
           End If
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
         End Try
       End With
     End Sub

@@ -53,6 +53,7 @@ Public Class BusinessLogic
         RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(ex.UserErrorMessage, False)
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex)
+        MessageBoxHelper.ShowOK(ex.Message)
       End Try
     End With
   End Sub

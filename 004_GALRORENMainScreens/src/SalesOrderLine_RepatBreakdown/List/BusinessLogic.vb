@@ -77,6 +77,7 @@ Public Class BusinessLogic
 				MessageBoxHelper.ShowOK(ce.UserErrorMessage)
 			Catch ex As Exception
 				Call MainForm.LogCustomMethodException(ex)
+				MessageBoxHelper.ShowOK(ex.Message)
 			End Try
 		End With
 	End Sub

@@ -39,9 +39,10 @@ Public Class BusinessLogic
 			_Cfg.CustomMethodResult = _cfg.CustomMethods.ExportSalesOrderLine_AssetSummaryButton_Click(sender, e)
 			If (_Cfg.CustomMethodResult.HasMessage) Then Call MessageBoxHelper.ShowOK(_Cfg.CustomMethodResult.UserMessage, False)
 		Catch ex As Exception
-			' Export failures are logged and swallowed, so the screen stays open, unlike the
+			' Export failures are logged and shown, and the screen stays open, unlike the
 			' filter handlers, which abort and close.
 			Call MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrderLine_Report\SalesOrderLine_Report.Details\BusinessLogic.vb", "ExportSalesOrderLine_AssetSummaryButton_Click")
+			MessageBoxHelper.ShowOK(ex.Message)
 		End Try
 	End Sub
 
@@ -54,6 +55,7 @@ Public Class BusinessLogic
 			If (_Cfg.CustomMethodResult.HasMessage) Then Call MessageBoxHelper.ShowOK(_Cfg.CustomMethodResult.UserMessage, False)
 		Catch ex As Exception
 			Call MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrderLine_Report\SalesOrderLine_Report.Details\BusinessLogic.vb", "ExportSalesOrderLine_AssetBreakdownButton_Click")
+			MessageBoxHelper.ShowOK(ex.Message)
 		End Try
 	End Sub
 

@@ -68,6 +68,7 @@ Public Class BusinessLogic
       Helpers.MessageBoxHelper.ShowOK(ex.UserErrorMessage)
     Catch ex As Exception
       MainForm.LogCustomMethodException(ex)
+      MessageBoxHelper.ShowOK(ex.Message)
     End Try
   End Sub
 

@@ -172,6 +172,7 @@ Namespace SalesOrderTransferLineImport.Details
 					Exit Sub
 				Catch ex As Exception
 					MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\SalesOrderTransferLineImport\SalesOrderTransferLineImport.Details\BusinessLogic.vb", "ExportSalesOrderTransferLine_InvalidImportButton_Click")
+					MessageBoxHelper.ShowOK(ex.Message)
 					Exit Sub
 				End Try
 

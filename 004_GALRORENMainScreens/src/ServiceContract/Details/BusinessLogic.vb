@@ -228,6 +228,7 @@ Namespace ServiceContract.Details
                     MessageBoxHelper.ShowOK(ex.UserErrorMessage, False)
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex)
+                    MessageBoxHelper.ShowOK(ex.Message)
                 End Try
             End With
 
@@ -248,6 +249,7 @@ Namespace ServiceContract.Details
                     MessageBoxHelper.ShowOK(ex.UserErrorMessage, False)
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex)
+                    MessageBoxHelper.ShowOK(ex.Message)
                 End Try
             End With
 

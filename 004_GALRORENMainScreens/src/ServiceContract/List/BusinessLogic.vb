@@ -70,6 +70,7 @@ Namespace ServiceContract.List
                     Return
                 Catch exception As Exception
                     MainForm.LogCustomMethodException(exception, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\ServiceContract\ServiceContract.List\BusinessLogic.vb", "ExportReportButton_Click")
+                    MessageBoxHelper.ShowOK(exception.Message)
                     Return
                 End Try
 

@@ -111,12 +111,13 @@ Namespace ServiceContractItemImport.Details
 				End If
 
 			Catch ex As CacheItemException
-				' Cache failures carry a user-facing message. Other exceptions are only logged.
+				' Cache failures carry a user-facing message. Other exceptions are logged and shown.
 				MainForm.LogCustomMethodException(ex)
 				MessageBoxHelper.ShowOK(ex.UserErrorMessage)
 				Return
 			Catch ex As Exception
 				MainForm.LogCustomMethodException(ex)
+				MessageBoxHelper.ShowOK(ex.Message)
 				Return
 			End Try
 

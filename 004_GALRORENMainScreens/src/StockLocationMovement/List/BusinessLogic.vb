@@ -101,8 +101,8 @@ Namespace StockLocationMovement.List
 
             Try
 
-                ' Runs the export through the custom methods. A user message is shown only when
-                ' the result has one. Exceptions are logged and not escalated, so a failed export
+                ' Runs the export through the custom methods. A user message is shown when the
+                ' result has one. Exceptions are logged and shown, not escalated, so a failed export
                 ' leaves the screen open, unlike the other handlers here, which abort it.
                 _cfg.CustomMethodResult = _cfg.CustomMethods.ExportStockLocationMovementReportButton_Click(sender, e)
 
@@ -112,6 +112,7 @@ Namespace StockLocationMovement.List
 
             Catch ex As Exception
                 MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\StockLocationMovement\StockLocationMovement.List\BusinessLogic.vb", "ExportStockLocationMovementReportButton_Click")
+                MessageBoxHelper.ShowOK(ex.Message)
             End Try
 
         End Sub

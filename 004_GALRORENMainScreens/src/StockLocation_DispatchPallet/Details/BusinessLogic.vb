@@ -89,6 +89,7 @@ Namespace StockLocation_DispatchPallet.Details
                     RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(ex.UserErrorMessage)
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex)
+                    MessageBoxHelper.ShowOK(ex.Message)
                 End Try
             End With
         End Sub

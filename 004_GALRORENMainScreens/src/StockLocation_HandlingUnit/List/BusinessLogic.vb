@@ -95,12 +95,13 @@ Public Class BusinessLogic
                 If Not rh.OpenAsExcel Then MessageBoxHelper.ShowOK(rh.ErrorMessage)
             Catch ex As GALROREN.Common.Structures.CacheItemException
                 ' CacheItemException carries a message meant for the user, while other exceptions
-                ' are only logged.
+                ' show their own.
                 MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\StockLocation_HandlingUnit\StockLocation_HandlingUnit.List\BusinessLogic.vb", "ExportReportButton_Click")
                 MessageBoxHelper.ShowOK(ex.UserErrorMessage)
                 Return
             Catch ex As Exception
                 MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\StockLocation_HandlingUnit\StockLocation_HandlingUnit.List\BusinessLogic.vb", "ExportReportButton_Click")
+                MessageBoxHelper.ShowOK(ex.Message)
                 Return
             End Try
         End With

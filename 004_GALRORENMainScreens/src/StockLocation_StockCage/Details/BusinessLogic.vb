@@ -203,7 +203,7 @@ Public Class BusinessLogic
 			Try
 				' The report is built from the layer filter's selected value and the cage's stock
 				' location ID. A CacheItemException shows its user message. Any other exception is
-				' only logged.
+				' logged and its message shown.
 				Dim rh As New RalnoRo.Reporting.Helpers.ReportHelper(
 								New GALROREN.Common.Reports.StockLocation_StockCageAsset.Excel.Report(
 									.Asset_StockLayerStockLocationIDFilterComboBox.SelectedValue,
@@ -220,6 +220,7 @@ Public Class BusinessLogic
 				Exit Sub
 			Catch ex2 As Exception
 				MainForm.LogCustomMethodException(ex2)
+				MessageBoxHelper.ShowOK(ex2.Message)
 				Exit Sub
 			End Try
 

@@ -94,6 +94,7 @@ Namespace StockLocation_StockCage.List
           Exit Sub
         Catch ex As Exception
           MainForm.LogCustomMethodException(ex)
+          MessageBoxHelper.ShowOK(ex.Message)
           Exit Sub
         End Try
       End With

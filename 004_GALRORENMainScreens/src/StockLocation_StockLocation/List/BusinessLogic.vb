@@ -45,6 +45,7 @@ Public Class BusinessLogic
         MessageBoxHelper.ShowOK(exCacheItem.UserErrorMessage)
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex)
+        MessageBoxHelper.ShowOK(ex.Message)
       End Try
     End With
   End Sub

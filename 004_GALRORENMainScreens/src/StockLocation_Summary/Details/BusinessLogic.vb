@@ -45,7 +45,7 @@ Public Class BusinessLogic
         Dim rh As New RalnoRo.Reporting.Helpers.ReportHelper(New GALROREN.Common.Reports.StockLocation_Summary.Excel.Report(.LocationIDFilterComboBox.SelectedValue, .HasAssetFilterCheckBox.IsChecked.Value, .HasNoAssetFilterCheckBox.IsChecked.Value))
 
         ' A report that fails to open shows its own error message. A CacheItemException also shows
-        ' a message, while any other exception is only logged.
+        ' a message, and so does any other exception, after logging.
         If Not rh.OpenAsExcel Then
           RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(rh.ErrorMessage)
         End If
@@ -55,6 +55,7 @@ Public Class BusinessLogic
         RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(ex.UserErrorMessage)
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\StockLocation_Summary\StockLocation_Summary.Details\BusinessLogic.vb", "StockLocation_Summary_ExportToExcelButton_Click")
+        MessageBoxHelper.ShowOK(ex.Message)
       End Try
     End With
   End Sub
@@ -74,6 +75,7 @@ Public Class BusinessLogic
         RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK(ex.UserErrorMessage)
       Catch ex As Exception
         MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\StockLocation_Summary\StockLocation_Summary.Details\BusinessLogic.vb", "StockLocation_Item_ExportToExcelButton_Click")
+        MessageBoxHelper.ShowOK(ex.Message)
       End Try
     End With
   End Sub

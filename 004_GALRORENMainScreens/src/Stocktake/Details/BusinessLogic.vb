@@ -213,8 +213,8 @@ Namespace Stocktake.Details
 
 			With _cfg.Fields
 
-				' A CacheItemException shows its user message. Any other exception is only logged,
-				' and no message is shown. A False result from OpenAsExcel shows the helper's own
+				' A CacheItemException shows its user message. Any other exception is logged, and
+				' its message is shown. A False result from OpenAsExcel shows the helper's own
 				' error message instead.
 				Try
 					' The report takes the tab's location filter, then its status filter, then the
@@ -228,6 +228,7 @@ Namespace Stocktake.Details
 					MessageBoxHelper.ShowOK(cacheException.UserErrorMessage)
 				Catch ex As Exception
 					MainForm.LogCustomMethodException(ex)
+					MessageBoxHelper.ShowOK(ex.Message)
 				End Try
 
 			End With
@@ -250,6 +251,7 @@ Namespace Stocktake.Details
 					MessageBoxHelper.ShowOK(cacheException.UserErrorMessage)
 				Catch ex As Exception
 					MainForm.LogCustomMethodException(ex)
+					MessageBoxHelper.ShowOK(ex.Message)
 				End Try
 
 			End With
@@ -271,6 +273,7 @@ Namespace Stocktake.Details
 					MessageBoxHelper.ShowOK(cacheException.UserErrorMessage)
 				Catch ex As Exception
 					MainForm.LogCustomMethodException(ex)
+					MessageBoxHelper.ShowOK(ex.Message)
 				End Try
 
 			End With
@@ -291,6 +294,7 @@ Namespace Stocktake.Details
 					MessageBoxHelper.ShowOK(cacheException.UserErrorMessage)
 				Catch ex As Exception
 					MainForm.LogCustomMethodException(ex)
+					MessageBoxHelper.ShowOK(ex.Message)
 				End Try
 
 			End With

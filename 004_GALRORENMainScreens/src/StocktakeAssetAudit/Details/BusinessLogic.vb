@@ -110,8 +110,8 @@ Namespace StocktakeAssetAudit.Details
         End Sub
 
         ''' <summary>
-        ''' A CacheItemException shows its user message after logging. Any other exception is only
-        ''' logged. A False result from OpenAsExcel shows the helper's error text.
+        ''' A CacheItemException shows its user message after logging. Any other exception is
+        ''' logged and shown. A False result from OpenAsExcel shows the helper's error text.
         ''' </summary>
         Public Sub ExportStocktakeAssetAudit_InvalidImportButton_Click(ByVal sender As Object, ByVal e As EventArgs)
 
@@ -131,6 +131,7 @@ Namespace StocktakeAssetAudit.Details
                 Exit Sub
             Catch Ex As Exception
                 MainForm.LogCustomMethodException(Ex)
+                MessageBoxHelper.ShowOK(Ex.Message)
                 Exit Sub
             End Try
 

@@ -106,6 +106,7 @@ Namespace UndoDispatchApprovalImport.Details
                     Exit Sub
                 Catch ex As Exception
                     MainForm.LogCustomMethodException(ex, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Gen\UndoDispatchApprovalImport\UndoDispatchApprovalImport.Details\BusinessLogic.vb", "ExportUndoDispatchApprovalImportButton_Click")
+                    MessageBoxHelper.ShowOK(ex.Message)
                     Exit Sub
                 End Try
 

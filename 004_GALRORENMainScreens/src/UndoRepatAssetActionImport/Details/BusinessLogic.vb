@@ -131,6 +131,7 @@ Namespace UndoRepatAssetActionImport.Details
 					Exit Sub
 				Catch ex1 As Exception
 					MainForm.LogCustomMethodException(ex1)
+					MessageBoxHelper.ShowOK(ex1.Message)
 					Exit Sub
 				End Try
 			End With
