@@ -44,9 +44,9 @@ Namespace Client.List
         Public Property ClientTypeID_CACHEITEM As CacheItem
 
         Public Function IsValid(fields As Fields) As Boolean
-            ' Only a masked client-type filter relies on the cached data. For any other permission
-            ' the check passes without looking at the cache.
-            If fields.ClientTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType = PermissionType.Masked Then
+            ' A client-type filter that is not masked relies on the cached data. A masked one
+            ' passes without looking at the cache.
+            If fields.ClientTypeIDFilterComboBox.ControlPermissions.CurrentPermissionType <> PermissionType.Masked Then
 
                 If ClientTypeID_CACHEITEM Is Nothing Then
 
