@@ -108,7 +108,8 @@ Public Class CustomMethods
                     ' lookup see the new line.
                     _cfg.BusinessLogic.SalesOrderLineID_TextChanged(sender, e)
                     'set the suggested stock cage
-                    SetSuggestedStockLocationName(Nothing, Nothing)
+                    Dim suggestResult As Common.Structures.ICustomMethodResult = SetSuggestedStockLocationName(Nothing, Nothing)
+                    If Not suggestResult.Success Then Return suggestResult
 
                     'AssetStatus
                     If .TrafficLightID Is Nothing Then
