@@ -790,6 +790,21 @@ Public Class OrdersScreenTests
     Ui.WaitUntil(Function() CInt(Scalar(_db, "SELECT count(*)::int FROM dbo.RepatAssetActionFile WHERE RepatAssetActionID = @p0", action)) = 0, "the action's link to the file to go")
   End Sub
 
+  ''' <summary>Add Repat Asset Action: Action Text typed before Claim Ownership is answered Yes stays (Yes asks for it).</summary>
+  <Fact>
+  Public Sub RepatActionTextTypedBeforeYesStays()
+    Dim dialog = Ui.OpenDialog(Of GALROREN.Main.Screens.RepatAssetAction.Editor.Fields)(_form, Sub() RalnoRo.WinForms.Base.App.MainForm.OpenDialog(GetType(GALROREN.Main.Screens.RepatAssetAction.Editor.Configuration), New GALROREN.Main.Screens.RepatAssetAction.Editor.SpawnParameters()))
+    Dim f = CType(CObj(dialog.Configuration.Fields), GALROREN.Main.Screens.RepatAssetAction.Editor.Fields)
+    Dim text = Ui.OnUI(dialog, Function()
+                                 f.ActionTextTextBox.Value = "Ours"
+                                 f.ClaimOwnershipYNAnswerIDComboBox.SelectedValue = CInt(Constants.Enums.YNAnswer.Yes)
+                                 Return CStr(f.ActionTextTextBox.Value)
+                               End Function)
+    dialog.BeginInvoke(New Action(Sub() f.MainCancelButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "the repat action dialog to close")
+    Assert.Equal("Ours", text)
+  End Sub
+
   ''' <summary>Edit Address, as Client Details opens it: Save stays grey while Address Line 1 or Town is empty, lit once both are filled.</summary>
   <Fact>
   Public Sub EditAddressSavesOnlyWithAddressLine1AndTown()
