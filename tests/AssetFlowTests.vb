@@ -789,4 +789,45 @@ Public Class AssetFlowScreensTests
     Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "Asset Check In to close")
   End Sub
 
+  ''' <summary>Asset Check In of an expected serial that was pre-checked in suggests the open cage made for its
+  ''' attributes with the pre-check-in's return reason: the reason is read before the cage is looked up.</summary>
+  <Fact>
+  Public Sub PreCheckedInSerialIsSuggestedTheCageOfItsReturnReason()
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+    Dim serial = "AFS-RR-" & tag
+    Dim clientID = CInt(Scalar(_db, "INSERT INTO dbo.Client (ClientName) VALUES (@p0) RETURNING ClientID", "AFS reason " & tag))
+    Dim order = _dal.SalesOrder.Save(clientID, Nothing, Nothing, False, 1, Nothing, Nothing, False, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Assert.True(_dal.SalesOrder_Delivery.Execute(order.ReturnValue, 100, 7, 1).Success)
+    Dim pallet = _dal.StockLocation_DeliveryPalletList.Get(order.ReturnValue, Nothing, Nothing, Nothing).Data.Rows(0).Field(Of Integer)(Silos.StockLocation_DeliveryPalletList.Fields.STOCKLOCATIONID)
+    Scalar(_db, "INSERT INTO dbo.SalesOrderLine (SalesOrderID, AssetSerialNo, AssetTypeID) VALUES (@p0, @p1, 1) RETURNING SalesOrderLineID", order.ReturnValue, serial)
+    Dim reasonID = _dal.ReturnReason.Get(False).Data.Rows(0).Field(Of Integer)(Silos.ReturnReason.Fields.RETURNREASONID)
+    Dim packet = _dal.AssetPreCheckIn.Save(Nothing, reasonID, "TRK-" & tag, clientID)
+    Assert.True(_dal.AssetPreCheckInItem.Save(packet.ReturnValue, Nothing, serial, 4).Success)
+    ' the open cage of an expected asset of type 1 on this order, client and owner, without photo or contract, for this reason
+    Dim cage = CInt(Scalar(_db, "SELECT dbo.usp_ProcessStockLocation_AddStockCage(layercount => 1)"))
+    Scalar(_db, "UPDATE dbo.StockLocation SET AssetMatchTypeID = 1, AssetModelID = NULL, AssetTypeID = 1, ConsignmentClientID = @p1, HasCheckInPhoto = false, " &
+                "LocationID = (SELECT p.LocationID FROM dbo.StockLocation p WHERE p.StockLocationID = @p2), SalesOrderID = @p3, ServiceContractID = NULL, " &
+                "OwnerClientID = @p1, ReturnReasonID = @p4, IsActive = true, IsComplete = false, IsClosed = false, IsInternal = false WHERE StockLocationID = @p0",
+           cage, clientID, pallet, order.ReturnValue, reasonID)
+
+    Dim dialog = OpenDialog(Of GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)(GetType(GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Configuration),
+                   New GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.SpawnParameters With {.DeliveryPalletStockLocationID = pallet, .SalesOrderMode_IsNotCheckInPhotoReq = True})
+    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)
+    Ui.WaitUntil(Function() Ui.OnUI(dialog, Function()
+                                              fields.AssetSerialNoTextBox.Controls(0).Focus()
+                                              Return dialog.ActiveControl IsNot Nothing
+                                            End Function), "the serial box's focus")
+    Ui.OnUI(dialog, Function()
+                      Dim box = fields.AssetSerialNoTextBox.Controls(0)
+                      box.Focus()
+                      box.Text = serial
+                      GetType(System.Windows.Forms.Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+                      Return True
+                    End Function)
+    Ui.WaitUntil(Function() Ui.OnUI(dialog, Function() fields.AssetMatchTypeID.HasValue AndAlso fields.ReturnReasonID.HasValue), "the serial's look-ups")
+    Assert.Equal(CType(cage, Integer?), Ui.OnUI(dialog, Function() fields.SuggestedStockCageStockLocationID))
+    dialog.BeginInvoke(New Action(Sub() fields.MainCancelButton.ButtonControl.PerformClick()))
+    Ui.WaitUntil(Function() RalnoRo.WinForms.Base.App.MainForm.CurrentDialog Is Nothing, "Asset Check In to close")
+  End Sub
+
 End Class
