@@ -1458,7 +1458,7 @@ Namespace Asset.Details
       With _cfg.fields
         ' An incomplete new row is dropped when focus leaves the grid, so a half-started row does
         ' not keep Save hidden.
-        If Not AssetStorageGrid_IsValid() AndAlso .AssetStorageGrid.CurrentRow IsNot Nothing AndAlso .AssetStorageGrid.CurrentRow.IsNewRow Then .AssetStorageGrid.DeleteCurrentRow()
+        If .AssetStorageGrid.CurrentRow IsNot Nothing AndAlso .AssetStorageGrid.CurrentRow.IsNewRow AndAlso Not AssetStorageGrid_RowIsValid(.AssetStorageGrid.CurrentRow) Then .AssetStorageGrid.DeleteCurrentRow()
       End With
     End Sub
 

@@ -591,9 +591,9 @@ Namespace AssetPreCheckIn.Details
 
         Friend Sub AssetPreCheckInGrid_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
             With _cfg.Fields
-                ' Leaving the grid removes a new row while the grid is invalid, so a half-filled
+                ' Leaving the grid removes a new row while that row is invalid, so a half-filled
                 ' row is not left behind.
-                If Not AssetPreCheckInGrid_IsValid() AndAlso Not .AssetPreCheckInGrid.CurrentRow(False) Is Nothing AndAlso .AssetPreCheckInGrid.CurrentRow(False).IsNewRow() Then
+                If Not .AssetPreCheckInGrid.CurrentRow(False) Is Nothing AndAlso .AssetPreCheckInGrid.CurrentRow(False).IsNewRow() AndAlso Not AssetPreCheckInGrid_RowIsValid(.AssetPreCheckInGrid.CurrentRow(False)) Then
                     .AssetPreCheckInGrid.DeleteCurrentRow()
                 End If
 

@@ -427,8 +427,8 @@ Public Class BusinessLogic
 
   Friend Sub Grid_Leave(sender As Object, e As EventArgs)
     With _cfg.Fields
-      ' Leaving the grid removes the current new row when the grid is invalid.
-      If Not Grid_IsValid() AndAlso Not .Grid.CurrentRow(False) Is Nothing AndAlso .Grid.CurrentRow(False).IsNewRow Then
+      ' Leaving the grid removes the current new row when that row is invalid.
+      If Not .Grid.CurrentRow(False) Is Nothing AndAlso .Grid.CurrentRow(False).IsNewRow AndAlso Not Grid_RowIsValid(.Grid.CurrentRow(False)) Then
         .Grid.DeleteCurrentRow()
       End If
     End With

@@ -603,9 +603,8 @@ Namespace Client.Details
             With _cfg.Fields
 
                 ' The Nothing check must come before IsNewRow, and AndAlso keeps that order safe.
-                ' Note that ClientTypeItemGrid_IsValid runs first, even when the grid has no
-                ' current row.
-                If Not ClientTypeItemGrid_IsValid() AndAlso Not .ClientTypeItemGrid.CurrentRow(False) Is Nothing AndAlso .ClientTypeItemGrid.CurrentRow(False).IsNewRow Then
+                ' ClientTypeItemGrid_RowIsValid runs last and checks only the current new row.
+                If Not .ClientTypeItemGrid.CurrentRow(False) Is Nothing AndAlso .ClientTypeItemGrid.CurrentRow(False).IsNewRow AndAlso Not ClientTypeItemGrid_RowIsValid(.ClientTypeItemGrid.CurrentRow(False)) Then
                     .ClientTypeItemGrid.DeleteCurrentRow()
                 End If
 
@@ -620,7 +619,7 @@ Namespace Client.Details
 
             With _cfg.Fields
 
-                If Not ContactGrid_IsValid() AndAlso Not .ContactGrid.CurrentRow(False) Is Nothing AndAlso .ContactGrid.CurrentRow(False).IsNewRow Then
+                If Not .ContactGrid.CurrentRow(False) Is Nothing AndAlso .ContactGrid.CurrentRow(False).IsNewRow AndAlso Not ContactGrid_RowIsValid(.ContactGrid.CurrentRow(False)) Then
                     .ContactGrid.DeleteCurrentRow()
                 End If
 
@@ -635,7 +634,7 @@ Namespace Client.Details
 
             With _cfg.Fields
 
-                If Not ClientInvoiceLineTypeGrid_IsValid() AndAlso Not .ClientInvoiceLineTypeGrid.CurrentRow(False) Is Nothing AndAlso .ClientInvoiceLineTypeGrid.CurrentRow(False).IsNewRow Then
+                If Not .ClientInvoiceLineTypeGrid.CurrentRow(False) Is Nothing AndAlso .ClientInvoiceLineTypeGrid.CurrentRow(False).IsNewRow AndAlso Not ClientInvoiceLineTypeGrid_RowIsValid(.ClientInvoiceLineTypeGrid.CurrentRow(False)) Then
                     .ClientInvoiceLineTypeGrid.DeleteCurrentRow()
                 End If
 
@@ -650,7 +649,7 @@ Namespace Client.Details
 
             With _cfg.Fields
 
-                If Not ClientInvoiceGroupGrid_IsValid() AndAlso Not .ClientInvoiceGroupGrid.CurrentRow(False) Is Nothing AndAlso .ClientInvoiceGroupGrid.CurrentRow(False).IsNewRow Then
+                If Not .ClientInvoiceGroupGrid.CurrentRow(False) Is Nothing AndAlso .ClientInvoiceGroupGrid.CurrentRow(False).IsNewRow AndAlso Not ClientInvoiceGroupGrid_RowIsValid(.ClientInvoiceGroupGrid.CurrentRow(False)) Then
                     .ClientInvoiceGroupGrid.DeleteCurrentRow()
                 End If
 
@@ -665,7 +664,7 @@ Namespace Client.Details
 
             With _cfg.Fields
 
-                If Not ClientAssetModelGrid_IsValid() AndAlso Not .ClientAssetModelGrid.CurrentRow(False) Is Nothing AndAlso .ClientAssetModelGrid.CurrentRow(False).IsNewRow Then
+                If Not .ClientAssetModelGrid.CurrentRow(False) Is Nothing AndAlso .ClientAssetModelGrid.CurrentRow(False).IsNewRow AndAlso Not ClientAssetModelGrid_RowIsValid(.ClientAssetModelGrid.CurrentRow(False)) Then
                     .ClientAssetModelGrid.DeleteCurrentRow()
                 End If
 
@@ -680,7 +679,7 @@ Namespace Client.Details
 
             With _cfg.Fields
 
-                If Not ClientBadgeLabelGrid_IsValid() AndAlso Not .ClientBadgeLabelGrid.CurrentRow(False) Is Nothing AndAlso .ClientBadgeLabelGrid.CurrentRow(False).IsNewRow Then
+                If Not .ClientBadgeLabelGrid.CurrentRow(False) Is Nothing AndAlso .ClientBadgeLabelGrid.CurrentRow(False).IsNewRow AndAlso Not ClientBadgeLabelGrid_RowIsValid(.ClientBadgeLabelGrid.CurrentRow(False)) Then
                     .ClientBadgeLabelGrid.DeleteCurrentRow()
                 End If
 
@@ -695,7 +694,7 @@ Namespace Client.Details
 
             With _cfg.Fields
 
-                If Not ClientAssetTypeGrid_IsValid() AndAlso Not .ClientAssetTypeGrid.CurrentRow(False) Is Nothing AndAlso .ClientAssetTypeGrid.CurrentRow(False).IsNewRow Then
+                If Not .ClientAssetTypeGrid.CurrentRow(False) Is Nothing AndAlso .ClientAssetTypeGrid.CurrentRow(False).IsNewRow AndAlso Not ClientAssetTypeGrid_RowIsValid(.ClientAssetTypeGrid.CurrentRow(False)) Then
                     .ClientAssetTypeGrid.DeleteCurrentRow()
                 End If
 
@@ -710,7 +709,7 @@ Namespace Client.Details
 
             With _cfg.Fields
 
-                If Not ModelGroup_ForeignAssetGrid_IsValid() AndAlso Not .ModelGroup_ForeignAssetGrid.CurrentRow(False) Is Nothing AndAlso .ModelGroup_ForeignAssetGrid.CurrentRow(False).IsNewRow Then
+                If Not .ModelGroup_ForeignAssetGrid.CurrentRow(False) Is Nothing AndAlso .ModelGroup_ForeignAssetGrid.CurrentRow(False).IsNewRow AndAlso Not ModelGroup_ForeignAssetGrid_RowIsValid(.ModelGroup_ForeignAssetGrid.CurrentRow(False)) Then
                     .ModelGroup_ForeignAssetGrid.DeleteCurrentRow()
                 End If
 
@@ -725,7 +724,7 @@ Namespace Client.Details
 
             With _cfg.Fields
 
-                If Not ModelGroupItem_ForeignAssetGrid_IsValid() AndAlso Not .ModelGroupItem_ForeignAssetGrid.CurrentRow(False) Is Nothing AndAlso .ModelGroupItem_ForeignAssetGrid.CurrentRow(False).IsNewRow Then
+                If Not .ModelGroupItem_ForeignAssetGrid.CurrentRow(False) Is Nothing AndAlso .ModelGroupItem_ForeignAssetGrid.CurrentRow(False).IsNewRow AndAlso Not ModelGroupItem_ForeignAssetGrid_RowIsValid(.ModelGroupItem_ForeignAssetGrid.CurrentRow(False)) Then
                     .ModelGroupItem_ForeignAssetGrid.DeleteCurrentRow()
                 End If
 
@@ -740,7 +739,7 @@ Namespace Client.Details
 
             With _cfg.Fields
 
-                If Not ModelGroup_RepatAssetGrid_IsValid() AndAlso Not .ModelGroup_RepatAssetGrid.CurrentRow(False) Is Nothing AndAlso .ModelGroup_RepatAssetGrid.CurrentRow(False).IsNewRow Then
+                If Not .ModelGroup_RepatAssetGrid.CurrentRow(False) Is Nothing AndAlso .ModelGroup_RepatAssetGrid.CurrentRow(False).IsNewRow AndAlso Not ModelGroup_RepatAssetGrid_RowIsValid(.ModelGroup_RepatAssetGrid.CurrentRow(False)) Then
                     .ModelGroup_RepatAssetGrid.DeleteCurrentRow()
                 End If
 
@@ -755,7 +754,7 @@ Namespace Client.Details
 
             With _cfg.Fields
 
-                If Not ModelGroupItem_RepatAssetGrid_IsValid() AndAlso Not .ModelGroupItem_RepatAssetGrid.CurrentRow(False) Is Nothing AndAlso .ModelGroupItem_RepatAssetGrid.CurrentRow(False).IsNewRow Then
+                If Not .ModelGroupItem_RepatAssetGrid.CurrentRow(False) Is Nothing AndAlso .ModelGroupItem_RepatAssetGrid.CurrentRow(False).IsNewRow AndAlso Not ModelGroupItem_RepatAssetGrid_RowIsValid(.ModelGroupItem_RepatAssetGrid.CurrentRow(False)) Then
                     .ModelGroupItem_RepatAssetGrid.DeleteCurrentRow()
                 End If
 

@@ -293,9 +293,9 @@ Namespace ClientInvoice.Details
 
       With _cfg.Fields
 
-        ' An invalid new row is removed when focus leaves the grid. AndAlso means the row is only
-        ' inspected when the grid is invalid, and IsNewRow is only read after the null check.
-        If (Not (Me.ClientInvoiceQueryGrid_IsValid)) AndAlso (.ClientInvoiceQueryGrid.CurrentRow(False) IsNot Nothing AndAlso .ClientInvoiceQueryGrid.CurrentRow(False).IsNewRow) Then
+        ' An invalid new row is removed when focus leaves the grid. AndAlso means IsNewRow is only
+        ' read after the null check, and the row is only validated when it is the new row.
+        If (.ClientInvoiceQueryGrid.CurrentRow(False) IsNot Nothing AndAlso .ClientInvoiceQueryGrid.CurrentRow(False).IsNewRow) AndAlso Not Me.ClientInvoiceQueryGrid_RowIsValid(.ClientInvoiceQueryGrid.CurrentRow(False)) Then
           .ClientInvoiceQueryGrid.DeleteCurrentRow()
         End If
 
@@ -307,7 +307,7 @@ Namespace ClientInvoice.Details
 
       With _cfg.Fields
 
-        If (Not (Me.ClientInvoiceDebitLineGrid_IsValid)) AndAlso (.ClientInvoiceDebitLineGrid.CurrentRow(False) IsNot Nothing AndAlso .ClientInvoiceDebitLineGrid.CurrentRow(False).IsNewRow) Then
+        If (.ClientInvoiceDebitLineGrid.CurrentRow(False) IsNot Nothing AndAlso .ClientInvoiceDebitLineGrid.CurrentRow(False).IsNewRow) AndAlso Not Me.ClientInvoiceDebitLineGrid_RowIsValid(.ClientInvoiceDebitLineGrid.CurrentRow(False)) Then
           .ClientInvoiceDebitLineGrid.DeleteCurrentRow()
         End If
 
@@ -319,7 +319,7 @@ Namespace ClientInvoice.Details
 
       With _cfg.Fields
 
-        If (Not (Me.ClientInvoiceCreditLineGrid_IsValid)) AndAlso (.ClientInvoiceCreditLineGrid.CurrentRow(False) IsNot Nothing AndAlso .ClientInvoiceCreditLineGrid.CurrentRow(False).IsNewRow) Then
+        If (.ClientInvoiceCreditLineGrid.CurrentRow(False) IsNot Nothing AndAlso .ClientInvoiceCreditLineGrid.CurrentRow(False).IsNewRow) AndAlso Not Me.ClientInvoiceCreditLineGrid_RowIsValid(.ClientInvoiceCreditLineGrid.CurrentRow(False)) Then
           .ClientInvoiceCreditLineGrid.DeleteCurrentRow()
         End If
 
@@ -331,7 +331,7 @@ Namespace ClientInvoice.Details
 
       With _cfg.Fields
 
-        If (Not (Me.ClientInvoiceFileGrid_IsValid)) AndAlso (.ClientInvoiceFileGrid.CurrentRow(False) IsNot Nothing AndAlso .ClientInvoiceFileGrid.CurrentRow(False).IsNewRow) Then
+        If (.ClientInvoiceFileGrid.CurrentRow(False) IsNot Nothing AndAlso .ClientInvoiceFileGrid.CurrentRow(False).IsNewRow) AndAlso Not Me.ClientInvoiceFileGrid_RowIsValid(.ClientInvoiceFileGrid.CurrentRow(False)) Then
           .ClientInvoiceFileGrid.DeleteCurrentRow()
         End If
 

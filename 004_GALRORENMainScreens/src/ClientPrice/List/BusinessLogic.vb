@@ -945,10 +945,10 @@ Namespace ClientPrice.List
 		''' </remarks>
 		Friend Sub Grid_Leave(sender As Object, e As System.EventArgs)
 			With _cfg.Fields
-				' Leaving the grid while it is invalid removes the current row only if it is a new
-				' row. The check is over the whole grid, so one invalid existing row is enough to
-				' remove an unfinished new current row.
-				If Not Grid_IsValid() AndAlso .Grid.CurrentRow(False) IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow Then
+				' Leaving the grid removes the current row only if it is a new row that is itself
+				' invalid. The check covers only this row, so an invalid existing row does not
+				' remove a valid new current row.
+				If .Grid.CurrentRow(False) IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow AndAlso Not Grid_RowIsValid(.Grid.CurrentRow) Then
 					.Grid.DeleteCurrentRow()
 				End If
 			End With

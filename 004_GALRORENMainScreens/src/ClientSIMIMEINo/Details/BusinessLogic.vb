@@ -1084,9 +1084,9 @@ Public Class BusinessLogic
 
         Dim fields = _cfg.Fields
 
-        ' Leaving the grid with a new, unfinished row that makes the grid invalid drops that row,
+        ' Leaving the grid with a new, unfinished row that is itself invalid drops that row,
         ' so it cannot keep Save disabled.
-        If Not Me.Grid_IsValid AndAlso fields.Grid.CurrentRow IsNot Nothing AndAlso fields.Grid.CurrentRow.IsNewRow Then
+        If fields.Grid.CurrentRow IsNot Nothing AndAlso fields.Grid.CurrentRow.IsNewRow AndAlso Not Me.Grid_RowIsValid(fields.Grid.CurrentRow) Then
             fields.Grid.DeleteCurrentRow()
         End If
 

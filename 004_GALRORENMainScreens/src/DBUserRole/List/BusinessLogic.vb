@@ -347,9 +347,9 @@ Namespace DBUserRole.List
 
             With _cfg.Fields
 
-                ' Leaving the grid while it is invalid removes the current row only if it is the
-                ' new blank row, so it cannot hold Save disabled.
-                If (Not Grid_IsValid()) AndAlso .Grid.CurrentRow IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow Then
+                ' Leaving the grid removes the current row only if it is the new row and that row
+                ' is invalid, so it cannot hold Save disabled.
+                If .Grid.CurrentRow IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow AndAlso Not Grid_RowIsValid(.Grid.CurrentRow) Then
                     .Grid.DeleteCurrentRow()
                 End If
 

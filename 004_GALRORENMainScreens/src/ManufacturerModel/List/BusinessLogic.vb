@@ -598,9 +598,9 @@ Namespace ManufacturerModel.List
 
         Friend Sub Grid_Leave(sender As Object, e As EventArgs)
             With _cfg.Fields
-                ' Grid_IsValid covers the whole grid, so an invalid row anywhere also removes a
-                ' current new row when focus leaves the grid.
-                If Not Grid_IsValid() AndAlso .Grid.CurrentRow IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow Then
+                ' Grid_RowIsValid covers only this row, so an invalid row elsewhere does not
+                ' remove a valid current new row when focus leaves the grid.
+                If .Grid.CurrentRow IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow AndAlso Not Grid_RowIsValid(.Grid.CurrentRow) Then
                     .Grid.DeleteCurrentRow()
                 End If
             End With

@@ -731,9 +731,9 @@ Namespace RepatAssetAction.Details
         ''' <summary>Handles the Leave event of the RepatAssetActionFileGrid grid.</summary>
         Friend Sub RepatAssetActionFileGrid_Leave(sender As Object, e As EventArgs)
             With _cfg.Fields
-                ' Leaving the grid while it is invalid discards an unfinished new row rather than
+                ' Leaving the grid with an invalid new row discards that unfinished row rather than
                 ' leaving it in the grid.
-                If Not RepatAssetActionFileGrid_IsValid AndAlso .RepatAssetActionFileGrid.CurrentRow IsNot Nothing AndAlso .RepatAssetActionFileGrid.CurrentRow.IsNewRow Then
+                If .RepatAssetActionFileGrid.CurrentRow IsNot Nothing AndAlso .RepatAssetActionFileGrid.CurrentRow.IsNewRow AndAlso Not RepatAssetActionFileGrid_RowIsValid(.RepatAssetActionFileGrid.CurrentRow) Then
                     .RepatAssetActionFileGrid.DeleteCurrentRow()
                 End If
             End With

@@ -222,7 +222,7 @@ Namespace SalesOrder.Details
 			With _cfg.Fields
 				' When focus leaves the grid, an invalid row that is still new is discarded.
 				' Existing rows are left alone even if invalid.
-				If Not SalesOrderLineGrid_IsValid() AndAlso .SalesOrderLineGrid.CurrentRow(False) IsNot Nothing AndAlso .SalesOrderLineGrid.CurrentRow(False).IsNewRow Then
+				If .SalesOrderLineGrid.CurrentRow(False) IsNot Nothing AndAlso .SalesOrderLineGrid.CurrentRow(False).IsNewRow AndAlso Not SalesOrderLineGrid_RowIsValid(.SalesOrderLineGrid.CurrentRow(False)) Then
 					.SalesOrderLineGrid.DeleteCurrentRow()
 				End If
 			End With
@@ -231,7 +231,7 @@ Namespace SalesOrder.Details
 		Friend Sub SalesOrderTransferLineGrid_Leave(sender As Object, e As EventArgs)
 
 			With _cfg.Fields
-				If Not SalesOrderTransferLineGrid_IsValid() AndAlso .SalesOrderTransferLineGrid.CurrentRow(False) IsNot Nothing AndAlso .SalesOrderTransferLineGrid.CurrentRow(False).IsNewRow Then
+				If .SalesOrderTransferLineGrid.CurrentRow(False) IsNot Nothing AndAlso .SalesOrderTransferLineGrid.CurrentRow(False).IsNewRow AndAlso Not SalesOrderTransferLineGrid_RowIsValid(.SalesOrderTransferLineGrid.CurrentRow(False)) Then
 					.SalesOrderTransferLineGrid.DeleteCurrentRow()
 				End If
 			End With
@@ -240,7 +240,7 @@ Namespace SalesOrder.Details
 		Friend Sub SalesOrderAssetTypeGrid_Leave(sender As Object, e As EventArgs)
 
 			With _cfg.Fields
-				If Not SalesOrderAssetTypeGrid_IsValid() AndAlso .SalesOrderAssetTypeGrid.CurrentRow(False) IsNot Nothing AndAlso .SalesOrderAssetTypeGrid.CurrentRow(False).IsNewRow Then
+				If .SalesOrderAssetTypeGrid.CurrentRow(False) IsNot Nothing AndAlso .SalesOrderAssetTypeGrid.CurrentRow(False).IsNewRow AndAlso Not SalesOrderAssetTypeGrid_RowIsValid(.SalesOrderAssetTypeGrid.CurrentRow(False)) Then
 					.SalesOrderAssetTypeGrid.DeleteCurrentRow()
 				End If
 			End With
@@ -249,7 +249,7 @@ Namespace SalesOrder.Details
 		Friend Sub SalesOrderFileGrid_Leave(sender As Object, e As EventArgs)
 
 			With _cfg.Fields
-				If Not SalesOrderFileGrid_IsValid() AndAlso .SalesOrderFileGrid.CurrentRow(False) IsNot Nothing AndAlso .SalesOrderFileGrid.CurrentRow(False).IsNewRow Then
+				If .SalesOrderFileGrid.CurrentRow(False) IsNot Nothing AndAlso .SalesOrderFileGrid.CurrentRow(False).IsNewRow AndAlso Not SalesOrderFileGrid_RowIsValid(.SalesOrderFileGrid.CurrentRow(False)) Then
 					.SalesOrderFileGrid.DeleteCurrentRow()
 				End If
 			End With

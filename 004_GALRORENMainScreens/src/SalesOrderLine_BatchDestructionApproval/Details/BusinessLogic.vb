@@ -1854,7 +1854,7 @@ Namespace SalesOrderLine_BatchDestructionApproval.Details
 
             With _cfg.Fields
 
-                If Not Grid_IsValid() AndAlso .Grid.CurrentRow(False) IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow Then
+                If .Grid.CurrentRow(False) IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow AndAlso Not Grid_RowIsValid(.Grid.CurrentRow) Then
                     .Grid.DeleteCurrentRow()
                 End If
 

@@ -1946,14 +1946,14 @@ Public Class BusinessLogic
     End Sub
 
     ''' <summary>
-    ''' Leaving the grid while it is invalid and positioned on a new row deletes that row, so a
+    ''' Leaving the grid while positioned on a new row that is invalid deletes that row, so a
     ''' half-entered new row is not left behind to block Save.
     ''' </summary>
     Friend Sub SalesOrderLine_DispatchApprovalGrid_Leave(sender As Object, e As System.EventArgs)
 
         With _cfg.Fields
 
-            If Not Me.SalesOrderLine_DispatchApprovalGrid_IsValid() AndAlso .SalesOrderLine_DispatchApprovalGrid.CurrentRow(False) IsNot Nothing AndAlso .SalesOrderLine_DispatchApprovalGrid.CurrentRow(False).IsNewRow Then
+            If .SalesOrderLine_DispatchApprovalGrid.CurrentRow(False) IsNot Nothing AndAlso .SalesOrderLine_DispatchApprovalGrid.CurrentRow(False).IsNewRow AndAlso Not Me.SalesOrderLine_DispatchApprovalGrid_RowIsValid(.SalesOrderLine_DispatchApprovalGrid.CurrentRow(False)) Then
                 .SalesOrderLine_DispatchApprovalGrid.DeleteCurrentRow()
             End If
 

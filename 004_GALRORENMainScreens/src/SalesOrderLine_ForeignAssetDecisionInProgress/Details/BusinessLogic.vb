@@ -1046,8 +1046,8 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 
 		Friend Sub Grid_Leave(sender As Object, e As EventArgs)
 			With _cfg.Fields
-				' if something was selected but the grid cannot save then cancel the row.
-				If Not Grid_IsValid() AndAlso .Grid.CurrentRow(False) IsNot Nothing AndAlso .Grid.CurrentRow(False).IsNewRow Then
+				' if something was selected but that new row is invalid then cancel the row.
+				If .Grid.CurrentRow(False) IsNot Nothing AndAlso .Grid.CurrentRow(False).IsNewRow AndAlso Not Grid_RowIsValid(.Grid.CurrentRow(False)) Then
 					.Grid.DeleteCurrentRow()
 				End If
 			End With

@@ -749,7 +749,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
         '''</summary>
         Friend Sub Grid_Leave(sender As Object, e As EventArgs)
             With _cfg.Fields
-                If Not Grid_IsValid() AndAlso .Grid.CurrentRow(False) IsNot Nothing AndAlso .Grid.CurrentRow(False).IsNewRow Then
+                If .Grid.CurrentRow(False) IsNot Nothing AndAlso .Grid.CurrentRow(False).IsNewRow AndAlso Not Grid_RowIsValid(.Grid.CurrentRow(False)) Then
                     .Grid.DeleteCurrentRow()
                 End If
             End With

@@ -1200,7 +1200,7 @@ Public Class BusinessLogic
 
     ' An invalid new row is removed when focus leaves the grid, so an unfinished row cannot keep
     ' Save hidden.
-    If Not Grid_IsValid() AndAlso f.Grid.CurrentRow(False) IsNot Nothing AndAlso f.Grid.CurrentRow(False).IsNewRow Then
+    If f.Grid.CurrentRow(False) IsNot Nothing AndAlso f.Grid.CurrentRow(False).IsNewRow AndAlso Not Grid_RowIsValid(f.Grid.CurrentRow(False)) Then
       f.Grid.DeleteCurrentRow()
     End If
   End Sub

@@ -206,7 +206,7 @@ Namespace Stocktake.Details
 				' When focus leaves the grid, an invalid new row is deleted, but invalid existing
 				' rows are kept. The Nothing check comes before IsNewRow, and AndAlso stops before
 				' the property is read.
-				If StocktakeStockLocationGrid_IsValid() = False AndAlso .StocktakeStockLocationGrid.CurrentRow(False) IsNot Nothing AndAlso .StocktakeStockLocationGrid.CurrentRow(False).IsNewRow Then
+				If .StocktakeStockLocationGrid.CurrentRow(False) IsNot Nothing AndAlso .StocktakeStockLocationGrid.CurrentRow(False).IsNewRow AndAlso StocktakeStockLocationGrid_RowIsValid(.StocktakeStockLocationGrid.CurrentRow(False)) = False Then
 
 					.StocktakeStockLocationGrid.DeleteCurrentRow()
 				End If
@@ -215,7 +215,7 @@ Namespace Stocktake.Details
 
 		Friend Sub StocktakeStockLocation_StockCageGrid_Leave(sender As Object, e As EventArgs)
 			With _cfg.Fields
-				If StocktakeStockLocation_StockCageGrid_IsValid() = False AndAlso .StocktakeStockLocation_StockCageGrid.CurrentRow(False) IsNot Nothing AndAlso .StocktakeStockLocation_StockCageGrid.CurrentRow(False).IsNewRow Then
+				If .StocktakeStockLocation_StockCageGrid.CurrentRow(False) IsNot Nothing AndAlso .StocktakeStockLocation_StockCageGrid.CurrentRow(False).IsNewRow AndAlso StocktakeStockLocation_StockCageGrid_RowIsValid(.StocktakeStockLocation_StockCageGrid.CurrentRow(False)) = False Then
 
 					.StocktakeStockLocation_StockCageGrid.DeleteCurrentRow()
 				End If
@@ -224,7 +224,7 @@ Namespace Stocktake.Details
 
 		Friend Sub StocktakeStockLocation_DispatchPalletGrid_Leave(sender As Object, e As EventArgs)
 			With _cfg.Fields
-				If StocktakeStockLocation_DispatchPalletGrid_IsValid() = False AndAlso .StocktakeStockLocation_DispatchPalletGrid.CurrentRow(False) IsNot Nothing AndAlso .StocktakeStockLocation_DispatchPalletGrid.CurrentRow(False).IsNewRow Then
+				If .StocktakeStockLocation_DispatchPalletGrid.CurrentRow(False) IsNot Nothing AndAlso .StocktakeStockLocation_DispatchPalletGrid.CurrentRow(False).IsNewRow AndAlso StocktakeStockLocation_DispatchPalletGrid_RowIsValid(.StocktakeStockLocation_DispatchPalletGrid.CurrentRow(False)) = False Then
 
 					.StocktakeStockLocation_DispatchPalletGrid.DeleteCurrentRow()
 				End If

@@ -1076,7 +1076,7 @@ Namespace StocktakeItem.Details
       With _cfg.Fields
 
         ' A new row that is still invalid when focus leaves the grid is removed.
-        If (Not StocktakeItemGrid_IsValid()) AndAlso .StocktakeItemGrid.CurrentRow(False) IsNot Nothing AndAlso .StocktakeItemGrid.CurrentRow(False).IsNewRow Then
+        If .StocktakeItemGrid.CurrentRow(False) IsNot Nothing AndAlso .StocktakeItemGrid.CurrentRow(False).IsNewRow AndAlso Not StocktakeItemGrid_RowIsValid(.StocktakeItemGrid.CurrentRow(False)) Then
           .StocktakeItemGrid.DeleteCurrentRow()
         End If
 

@@ -272,14 +272,14 @@ Public Class BusinessLogic
     End Sub
 
     ''' <summary>
-    ''' When focus leaves the grid while it is invalid, an unfinished new row is removed rather than
+    ''' When focus leaves the grid, an unfinished new row that is invalid is removed rather than
     ''' kept.
     ''' </summary>
     Friend Sub Grid_Leave(sender As Object, e As EventArgs)
 
         With _cfg.Fields
 
-            If Grid_IsValid() = False AndAlso .Grid.CurrentRow IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow Then
+            If .Grid.CurrentRow IsNot Nothing AndAlso .Grid.CurrentRow.IsNewRow AndAlso Grid_RowIsValid(.Grid.CurrentRow) = False Then
 
                 .Grid.DeleteCurrentRow()
             End If
