@@ -488,6 +488,35 @@ Public Class SecurityScreensTests
     End Try
   End Sub
 
+  ''' <summary>User Roles: a complete new role typed in stays when the focus leaves the grid while another role's name is blanked.</summary>
+  <Fact>
+  Public Sub UserRolesKeepAValidNewRowOnLeavingTheGridWhileAnotherRowIsInvalid()
+    Dim screen = OpenScreen(Of GALROREN.Main.Screens.DBUserRole.List.Fields)("DBUserRole_List")
+    WaitUntil(Function() OnUI(Of Boolean)(_form, Function() screen.Grid.Data IsNot Nothing), "the user roles")
+    Dim name = "kept" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim column = GALROREN.Common.DAL.Silos.DBUserRole.Fields.USERROLENAME
+    Try
+      OnUI(_form, Function()
+                    Dim view = Descendants(screen.Grid).OfType(Of DataGridView)().First()
+                    view.Focus()
+                    Dim type = Sub(row As DataGridViewRow, text As String)
+                                 view.CurrentCell = row.Cells(column)
+                                 view.BeginEdit(True)
+                                 view.EditingControl.Text = text
+                                 view.NotifyCurrentCellDirty(True)
+                               End Sub
+                    ' Operative's name blanked, then a new role's name typed in the blank row.
+                    type(view.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(column).Value) = "Operative"), "")
+                    type(view.Rows(view.Rows.Count - 1), name)
+                    ' The focus moves on to Cancel: the grid's Leave runs.
+                    Return CType(screen.GridCancelButton.ButtonControl, Control).Focus()
+                  End Function)
+      Assert.Contains(name, OnUI(_form, Function() screen.Grid.Data.AsEnumerable().Select(Function(r) r.Field(Of String)(column)).ToList()))
+    Finally
+      Press(_form, screen.GridCancelButton)
+    End Try
+  End Sub
+
   ''' <summary>Stock Locations: a new place typed into the grid takes the Exclude From Storage Invoicing? tick, and Save stores it.</summary>
   <Fact>
   Public Sub StockLocationsNewPlaceTakesTheExcludeFromStorageInvoicingTickThatSaveStores()
