@@ -602,6 +602,26 @@ Public Class AssetFlowScreensTests
     Return Ui.OpenDialog(Of TFields)(_form, Sub() RalnoRo.WinForms.Base.App.MainForm.OpenDialog(configurationType, spawn))
   End Function
 
+  ''' <summary>Opens Asset Check In on the delivery pallet, types the serial and leaves the box (Tab): the serial's look-up.</summary>
+  Private Function ScanIntoCheckIn(pallet As Integer, serial As String) As (Dialog As RalnoRo.WinForms.Layout.Screens.DialogForm, Fields As GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)
+    Dim dialog = OpenDialog(Of GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)(GetType(GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Configuration),
+                   New GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.SpawnParameters With {.DeliveryPalletStockLocationID = pallet, .SalesOrderMode_IsNotCheckInPhotoReq = True})
+    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)
+    ' the screen reads its focused control as the box is left: the dialog must have taken the focus first
+    Ui.WaitUntil(Function() Ui.OnUI(dialog, Function()
+                                              fields.AssetSerialNoTextBox.Controls(0).Focus()
+                                              Return dialog.ActiveControl IsNot Nothing
+                                            End Function), "the serial box's focus")
+    Ui.OnUI(dialog, Function()
+                      Dim box = fields.AssetSerialNoTextBox.Controls(0)
+                      box.Focus()
+                      box.Text = serial
+                      GetType(System.Windows.Forms.Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+                      Return True
+                    End Function)
+    Return (dialog, fields)
+  End Function
+
   ''' <summary>A step saved in its editor (a result code of its step type) is counted on its order line once the
   ''' editor closes: no next step, one processed, processing complete.</summary>
   <Fact>
@@ -763,21 +783,8 @@ Public Class AssetFlowScreensTests
     Assert.True(_dal.SalesOrder_Delivery.Execute(order.ReturnValue, 100, 7, 1).Success)
     Dim pallet = _dal.StockLocation_DeliveryPalletList.Get(order.ReturnValue, Nothing, Nothing, Nothing).Data.Rows(0).Field(Of Integer)(Silos.StockLocation_DeliveryPalletList.Fields.STOCKLOCATIONID)
 
-    Dim dialog = OpenDialog(Of GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)(GetType(GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Configuration),
-                   New GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.SpawnParameters With {.DeliveryPalletStockLocationID = pallet, .SalesOrderMode_IsNotCheckInPhotoReq = True})
-    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)
-    ' the screen reads its focused control as the box is left: the dialog must have taken the focus first
-    Ui.WaitUntil(Function() Ui.OnUI(dialog, Function()
-                                              fields.AssetSerialNoTextBox.Controls(0).Focus()
-                                              Return dialog.ActiveControl IsNot Nothing
-                                            End Function), "the serial box's focus")
-    Ui.OnUI(dialog, Function()
-                      Dim box = fields.AssetSerialNoTextBox.Controls(0) ' typed in, then the box is left (Tab): the serial's look-up
-                      box.Focus()
-                      box.Text = "AFS-PH-" & tag
-                      GetType(System.Windows.Forms.Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
-                      Return True
-                    End Function)
+    Dim scan = ScanIntoCheckIn(pallet, "AFS-PH-" & tag)
+    Dim dialog = scan.Dialog, fields = scan.Fields
     Ui.WaitUntil(Function() Ui.OnUI(dialog, Function() fields.AssetMatchTypeID.HasValue), "the serial's look-up")
     Ui.OnUI(dialog, Function()
                       fields.AssetTypeIDComboBox.SelectedValue = 3
@@ -810,20 +817,8 @@ Public Class AssetFlowScreensTests
                 "OwnerClientID = @p1, ReturnReasonID = @p4, IsActive = true, IsComplete = false, IsClosed = false, IsInternal = false WHERE StockLocationID = @p0",
            cage, clientID, pallet, order.ReturnValue, reasonID)
 
-    Dim dialog = OpenDialog(Of GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)(GetType(GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Configuration),
-                   New GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.SpawnParameters With {.DeliveryPalletStockLocationID = pallet, .SalesOrderMode_IsNotCheckInPhotoReq = True})
-    Dim fields = CType(dialog.Configuration.Fields, GALROREN.Main.Screens.SalesOrderLine_CheckIn.Editor.Fields)
-    Ui.WaitUntil(Function() Ui.OnUI(dialog, Function()
-                                              fields.AssetSerialNoTextBox.Controls(0).Focus()
-                                              Return dialog.ActiveControl IsNot Nothing
-                                            End Function), "the serial box's focus")
-    Ui.OnUI(dialog, Function()
-                      Dim box = fields.AssetSerialNoTextBox.Controls(0)
-                      box.Focus()
-                      box.Text = serial
-                      GetType(System.Windows.Forms.Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
-                      Return True
-                    End Function)
+    Dim scan = ScanIntoCheckIn(pallet, serial)
+    Dim dialog = scan.Dialog, fields = scan.Fields
     Ui.WaitUntil(Function() Ui.OnUI(dialog, Function() fields.AssetMatchTypeID.HasValue AndAlso fields.ReturnReasonID.HasValue), "the serial's look-ups")
     Assert.Equal(CType(cage, Integer?), Ui.OnUI(dialog, Function() fields.SuggestedStockCageStockLocationID))
     dialog.BeginInvoke(New Action(Sub() fields.MainCancelButton.ButtonControl.PerformClick()))
