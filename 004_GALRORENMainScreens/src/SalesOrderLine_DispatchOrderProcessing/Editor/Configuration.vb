@@ -249,7 +249,7 @@ Namespace SalesOrderLine_DispatchOrderProcessing.Editor
 
 			Dim nextControl As Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 			If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-				Return GetNextControl(nextControl, True, currentIndex, limit)
+				Return GetNextControl(nextControl, isForward, currentIndex, limit)
 			Else
 				Return nextControl
 			End If
