@@ -368,6 +368,7 @@ Namespace SalesOrderLine_DispatchOrderProcessing.Editor
             End If
 
           Else
+            .SuggestedStockLocationID = Nothing
             .SuggestedStockLocationNameTextBox.Value = Nothing
             .SuggestedParentStockLocationFullNameTextBox.Value = Nothing
             .NewParentStockLocationNameTextBox.Value = Nothing
