@@ -216,8 +216,6 @@ LastLines:
                     RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(IsContentShowing)
                 End If
 
-                Fields.Tabs.ResumeDrawing()
-
             Catch ex As GALROREN.Common.Structures.ScreenDataException
                 SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
 
@@ -225,6 +223,8 @@ LastLines:
                 SetAbortAndClose(ex)
 
             Finally
+                Fields.Tabs.ResumeDrawing()
+
                 ' Unlike Initialise, escalation here also requires IsNotValidation.
                 If IsAbortAndClose AndAlso IsNotValidation Then
                     MainForm.ScreenCriticalError(Me)
@@ -267,7 +267,7 @@ LastLines:
             If currentIndex > limit Then Return Nothing
             Dim nextControl As System.Windows.Forms.Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
             If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-                Return GetNextControl(currentControl:=nextControl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+                Return GetNextControl(currentControl:=nextControl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
             End If
             Return nextControl
         End Function
