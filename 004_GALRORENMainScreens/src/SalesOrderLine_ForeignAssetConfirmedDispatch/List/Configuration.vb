@@ -208,7 +208,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
         End Sub
 
         ''' <summary>
-        ''' Walks forward past controls without a tab stop. It returns Nothing after more than limit
+        ''' Walks in the given direction past controls without a tab stop. It returns Nothing after more than limit
         ''' steps, which is 50 by default, so recursion depth stays bounded.
         ''' </summary>
         Friend Function GetNextControl(currentControl As Control, isForward As Boolean, Optional currentIndex As Integer = 0, Optional ByVal limit As Integer = 50) As Control
@@ -219,7 +219,7 @@ Namespace SalesOrderLine_ForeignAssetConfirmedDispatch.List
                 Dim nextControl As Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
                 If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-                    Return GetNextControl(nextControl, True, currentIndex, limit)
+                    Return GetNextControl(nextControl, isForward, currentIndex, limit)
                 Else
                     Return nextControl
                 End If
