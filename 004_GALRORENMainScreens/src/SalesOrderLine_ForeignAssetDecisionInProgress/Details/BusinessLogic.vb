@@ -1035,6 +1035,7 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 			With _cfg.Fields
 				If Not .ClientID.HasValue Then
 					_cfg.DataBinder.IsDirty = False
+					.Grid.IsDirty = False
 					Main_RefreshControlPermissions(WinForms.Constants.UserInteractionType.Save)
 					WinForms.Base.MainForm.CloseScreen(_cfg)
 				Else
