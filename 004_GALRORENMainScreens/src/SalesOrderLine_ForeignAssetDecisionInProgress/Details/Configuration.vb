@@ -326,9 +326,9 @@ Namespace SalesOrderLine_ForeignAssetDecisionInProgress.Details
 			If currentIndex > limit Then Return Nothing
 			Dim resultControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 			If resultControl IsNot Nothing AndAlso Not resultControl.TabStop Then
-				' Skipping over controls that are not tab stops always continues forward, whatever
-				' isForward was.
-				Return Me.GetNextControl(resultControl, True, currentIndex, limit)
+				' Skipping over controls that are not tab stops continues in the same direction as
+				' isForward.
+				Return Me.GetNextControl(resultControl, isForward, currentIndex, limit)
 			Else
 				Return resultControl
 			End If
