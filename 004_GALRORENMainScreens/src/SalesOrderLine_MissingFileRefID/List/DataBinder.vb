@@ -180,6 +180,7 @@ Namespace SalesOrderLine_MissingFileRefID.List
             ' Stops change handlers from firing while filter values and lists are set, for example
             ' a type change reloading the model list part-way through.
             RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = True
+            Try
 
             ' Filters are cleared only on first load, so a later refresh keeps what the user
             ' picked.
@@ -281,8 +282,10 @@ Namespace SalesOrderLine_MissingFileRefID.List
 
 
             ' Events are turned back on only after every list is loaded. If one of the Throw lines
-            ' above runs, this line is not reached.
-            RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+            ' above runs, they are still turned back on before the exception leaves this method.
+            Finally
+                RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+            End Try
 
             ' The filter button is hidden while the filters fail Filters_IsValid.
             If _cfg.DataBinder.Filters_IsValid = True Then
