@@ -193,7 +193,7 @@ Namespace SalesOrderLine_MoreWorkReq.List
 
         Case "GRID_EDITASSETBUTTON"
 
-          If row.Value(Fields.Grid_Columns.SalesOrderLineID) Is Nothing Then Return
+          If row.Value(Fields.Grid_Columns.AssetID) Is Nothing Then Return
 
           App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.Asset.Details.Configuration), New Asset.Details.SpawnParameters() With {.AssetID = row.Value(Fields.Grid_Columns.AssetID)})
 
