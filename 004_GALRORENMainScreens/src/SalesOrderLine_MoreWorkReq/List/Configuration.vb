@@ -289,7 +289,7 @@ Namespace SalesOrderLine_MoreWorkReq.List
             Else
                 ctl = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
                 If ctl IsNot Nothing AndAlso Not ctl.TabStop Then
-                    ctl = GetNextControl(ctl, True, currentIndex, limit)
+                    ctl = GetNextControl(ctl, isForward, currentIndex, limit)
                 End If
             End If
 
