@@ -240,12 +240,12 @@ Namespace SalesOrderLine_OperativeSummary.Details
           RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(IsContentShowing)
         End If
 
-        Fields.Tabs.ResumeDrawing()
       Catch e As ScreenDataException
         SetAbortAndClose(e, e.Message, e.ParameterText, e.UserErrorMessage)
       Catch e As Exception
         SetAbortAndClose(e)
       Finally
+        Fields.Tabs.ResumeDrawing()
         ' The critical-error report needs both an abort and IsNotValidation.
         If IsAbortAndClose AndAlso IsNotValidation Then MainForm.ScreenCriticalError(Me)
       End Try
@@ -286,8 +286,8 @@ Namespace SalesOrderLine_OperativeSummary.Details
     End Sub
 
     ''' <summary>
-    ''' Walks the tab order and skips controls without TabStop. After the first step it always walks
-    ''' forward. The limit bounds the recursion: with the default of 50, at most 50 controls are
+    ''' Walks the tab order and skips controls without TabStop. Every step walks in the requested
+    ''' direction. The limit bounds the recursion: with the default of 50, at most 50 controls are
     ''' examined before Nothing is returned. Nothing is also returned when the end of the order is
     ''' reached.
     ''' </summary>
@@ -298,7 +298,7 @@ Namespace SalesOrderLine_OperativeSummary.Details
       ' Screen is typed Object, so this call is resolved at run time.
       Dim ctl As Windows.Forms.Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
       If ctl IsNot Nothing AndAlso Not ctl.TabStop Then
-        Return GetNextControl(ctl, True, currentIndex, limit)
+        Return GetNextControl(ctl, isForward, currentIndex, limit)
       Else
         Return ctl
       End If
