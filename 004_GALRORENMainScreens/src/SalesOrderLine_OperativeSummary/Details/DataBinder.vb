@@ -255,9 +255,10 @@ Namespace SalesOrderLine_OperativeSummary.Details
         Public Sub RefreshMainFilters()
             Dim f As Fields = _cfg.Fields
 
-            ' Every value and list set below happens while this flag is on. It is cleared only
-            ' after all lists are loaded.
+            ' Every value and list set below happens while this flag is on. It is cleared after
+            ' all lists are loaded, or when a lookup fails.
             WFSV.IsSuppressEvents = True
+            Try
 
             ' Filters are blanked only on first load. On later calls the current selections are
             ' kept and the lists are reloaded around them.
@@ -333,7 +334,9 @@ Namespace SalesOrderLine_OperativeSummary.Details
             End If
 
 
-            WFSV.IsSuppressEvents = False
+            Finally
+                WFSV.IsSuppressEvents = False
+            End Try
 
             ' The filter button is hidden rather than disabled while the filters are invalid. This
             ' check runs after event suppression ends.
