@@ -341,7 +341,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
 
             ' A Nothing result from the screen is returned as is and ends the walk.
             If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
-                Return GetNextControl(currentControl:=nextControl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+                Return GetNextControl(currentControl:=nextControl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
             Else
                 Return nextControl
             End If
