@@ -21,6 +21,8 @@ Namespace SalesOrderLine_Processing.Selector
             ' Refresh_Grid hides the grid and skips the query while IsDisplayOnLoad is False.
             If _cfg.Fields.IsAutoSelect.GetValueOrDefault Then
                 _cfg.IsDisplayOnLoad = False
+            Else
+                _cfg.IsDisplayOnLoad = True
             End If
 
             Return New GALROREN.Common.Structures.CustomMethodSuccess
