@@ -218,12 +218,12 @@ Partial Public Class Configuration
                 App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
             End If
 
-            Me.Fields.Tabs.ResumeDrawing()
         Catch ex As ScreenDataException
             Me.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
         Catch ex As Exception
             Me.SetAbortAndClose(ex)
         Finally
+            Me.Fields.Tabs.ResumeDrawing()
             ' Aborts are not reported as critical errors when IsNotValidation is False.
             If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then MainForm.ScreenCriticalError(Me)
         End Try
@@ -286,7 +286,7 @@ Partial Public Class Configuration
         Dim nextCtl As Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
         ' A control that is not a tab stop is skipped by recursing from it.
         If nextCtl IsNot Nothing AndAlso nextCtl.TabStop = False Then
-            Return GetNextControl(currentControl:=nextCtl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+            Return GetNextControl(currentControl:=nextCtl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
         End If
         Return nextCtl
     End Function
