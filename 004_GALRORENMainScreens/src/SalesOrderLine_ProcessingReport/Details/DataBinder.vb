@@ -121,6 +121,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
                 ' Values are set in code below, so change events are held back to keep filter
                 ' handlers from firing part way through.
                 WFSV.IsSuppressEvents = True
+                Try
                 ' Filters are reset only on first load. Later calls keep the user's selections and
                 ' only reload the lists.
                 If Not _cfg.IsInitialised Then
@@ -174,7 +175,9 @@ Namespace SalesOrderLine_ProcessingReport.Details
                     .AssetModelIDFilterComboBox.SelectedValue = Nothing
                     .AssetModelIDFilterComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.READONLY
                 End If
-                WFSV.IsSuppressEvents = False
+                Finally
+                    WFSV.IsSuppressEvents = False
+                End Try
                 ' The filter button is only shown once the required filters are valid.
                 If _cfg.DataBinder.Filters_IsValid Then
                     .FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.EDIT
