@@ -145,11 +145,11 @@ Namespace SalesOrderLine_Quarantine.List
                 Case "GRID_EDITSALESORDER_QUARANTINEADDBUTTON"
                     ' The order ID cell is read through DirectCast to Integer?, so it must hold an
                     ' Integer or Nothing; any other boxed type throws InvalidCastException.
-                    If row.Value(Fields.Grid_Columns.ConsignmentClientID) IsNot Nothing Then
+                    If row.Value(Fields.Grid_Columns.QuarantineAddSalesOrderID) IsNot Nothing Then
                         App.MainForm.OpenScreen(GetType(Screens.SalesOrder.Details.Configuration), New Screens.SalesOrder.Details.SpawnParameters With {.SalesOrderID = DirectCast(row.Value(Fields.Grid_Columns.QuarantineAddSalesOrderID), Integer?)})
                     End If
                 Case "GRID_EDITSALESORDER_QUARANTINEREMOVEBUTTON"
-                    If row.Value(Fields.Grid_Columns.ConsignmentClientID) IsNot Nothing Then
+                    If row.Value(Fields.Grid_Columns.QuarantineRemoveSalesOrderID) IsNot Nothing Then
                         App.MainForm.OpenScreen(GetType(Screens.SalesOrder.Details.Configuration), New Screens.SalesOrder.Details.SpawnParameters With {.SalesOrderID = DirectCast(row.Value(Fields.Grid_Columns.QuarantineRemoveSalesOrderID), Integer?)})
                     End If
             End Select
