@@ -343,7 +343,7 @@ ExitPoint:
         Dim ctl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
         ' A Nothing result is returned as is, so reaching the end of the order stops the walk.
         If ctl IsNot Nothing AndAlso Not ctl.TabStop = True Then
-            Return GetNextControl(ctl, True, currentIndex, limit)
+            Return GetNextControl(ctl, isForward, currentIndex, limit)
         Else
             Return ctl
         End If
