@@ -236,13 +236,12 @@ Namespace SalesOrderLine_RepatAssetDecisionReview.List
           RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
         End If
 
-        Me.Fields.Tabs.ResumeDrawing()
-
       Catch dataEx As Common.Structures.ScreenDataException
         Me.SetAbortAndClose(dataEx, dataEx.Message, dataEx.ParameterText, dataEx.UserErrorMessage, Nothing)
       Catch ex As Exception
         Me.SetAbortAndClose(ex, Nothing, Nothing, Nothing, Nothing)
       Finally
+        Me.Fields.Tabs.ResumeDrawing()
         ' A critical error is raised only when IsNotValidation also holds.
         If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
           MainForm.ScreenCriticalError(Me)
@@ -301,7 +300,7 @@ Namespace SalesOrderLine_RepatAssetDecisionReview.List
       Dim res As Control = Me.Screen.GetNextControl(currentControl, isForward)
 
       If res IsNot Nothing AndAlso Not res.TabStop Then
-        Return Me.GetNextControl(res, True, currentIndex, limit)
+        Return Me.GetNextControl(res, isForward, currentIndex, limit)
       Else
         Return res
       End If
