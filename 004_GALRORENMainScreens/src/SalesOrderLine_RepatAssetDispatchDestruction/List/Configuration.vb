@@ -253,13 +253,12 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
                     MainForm.ExpandFilterPanel(IsContentShowing)
                 End If
 
-                Fields.Tabs.ResumeDrawing()
-
             Catch ex As Structures.ScreenDataException
                 SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
             Catch ex As Exception
                 SetAbortAndClose(ex)
             Finally
+                Fields.Tabs.ResumeDrawing()
                 ' The critical error is shown only when IsNotValidation also holds.
                 If IsAbortAndClose AndAlso IsNotValidation Then
                     MainForm.ScreenCriticalError(Me)
@@ -340,7 +339,7 @@ Namespace SalesOrderLine_RepatAssetDispatchDestruction.List
 
             If ctl IsNot Nothing AndAlso Not ctl.TabStop Then
                 'keep jumping until we find the next tabstop - tail recursion
-                Return GetNextControl(ctl, True, currentIndex, limit)
+                Return GetNextControl(ctl, isForward, currentIndex, limit)
             End If
 
             Return ctl
