@@ -102,6 +102,7 @@ Public Class DataBinder
         Dim fld = _cfg.Fields
         ' This stops the combo changes below from firing filter events while the list is rebuilt.
         WFSV.IsSuppressEvents = True
+        Try
 
         If Not _cfg.IsInitialised Then
             ' The selection is cleared only on first load, so later refreshes keep the user's
@@ -114,7 +115,9 @@ Public Class DataBinder
         fld.CompositeOwnerClientIDFilterComboBox.Initialize(FILTER_PANEL_DATA.CompositeOwnerClientID_CACHEITEM.Data, Common.DAL.Silos.Client_OwnerInclIndustryList.Fields.CLIENTID, Common.DAL.Silos.Client_OwnerInclIndustryList.Fields.CLIENTNAME)
 
         If Not _cfg.IsInitialised AndAlso _cfg.SpawnParameters.HasSpawnCallValue Then fld.CompositeOwnerClientIDFilterComboBox.SelectedValue = _cfg.SpawnParameters.CompositeOwnerClientID
-        WFSV.IsSuppressEvents = False
+        Finally
+            WFSV.IsSuppressEvents = False
+        End Try
 
         ' Filters_IsValid always returns True, so the button is always enabled.
         If _cfg.DataBinder.Filters_IsValid Then
