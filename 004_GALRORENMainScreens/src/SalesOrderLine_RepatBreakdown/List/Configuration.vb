@@ -228,8 +228,6 @@ Namespace SalesOrderLine_RepatBreakdown.List
                     App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
                 End If
 
-                Me.Fields.Tabs.ResumeDrawing()
-
 
             Catch ex As ScreenDataException
                 Me.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage, Nothing)
@@ -238,6 +236,7 @@ Namespace SalesOrderLine_RepatBreakdown.List
                 Me.SetAbortAndClose(ex, )
 
             Finally
+                Me.Fields.Tabs.ResumeDrawing()
                 ' Aborts raised during validation are not escalated to a critical screen error.
                 If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then MainForm.ScreenCriticalError(Me)
             End Try
