@@ -79,7 +79,7 @@ Public Class DataBinder
                             Dim txt = row.Field(Of String)(Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
                             ' Each missing row becomes one entry, giving its key plus the stored
                             ' error text from the first "*" onward.
-                            formerLoadError.Add($"{Grid_Columns.SalesOrderLineID.ColumnName}: {SalesOrderLineID}{vbCrLf}{If(txt.Substring(txt.IndexOf("*"c)) & vbCrLf, "")}")
+                            formerLoadError.Add($"{Grid_Columns.SalesOrderLineID.ColumnName}: {SalesOrderLineID}{vbCrLf}{If(txt IsNot Nothing AndAlso txt.IndexOf("*"c) >= 0, txt.Substring(txt.IndexOf("*"c)) & vbCrLf, "")}")
                         Else
                             'replace row in _internal_ DataTable (not that internal DT is ever assigned to _external_ DT after Grid load; the external _is_ assigned but _never_ sees _internal_ updates)
                             grid_DataTable.Rows(grid_DataTable.Rows.IndexOf(rowToReplace(0))).ItemArray = row.ItemArray
