@@ -323,7 +323,7 @@ Namespace SalesOrderLine_RepatriationTransfer.Details
 
             Dim result As Control = Screen.GetNextControl(currentControl, isForward)
             If result IsNot Nothing AndAlso Not result.TabStop Then
-                Return GetNextControl(result, True, currentIndex, limit)
+                Return GetNextControl(result, isForward, currentIndex, limit)
             Else
                 Return result
             End If
