@@ -221,6 +221,7 @@ Namespace SalesOrderLine_Report.Details
 
                 ' Suppress control events.
                 WFSV.IsSuppressEvents = True
+                Try
 
                 ' On first load every filter is cleared before the lists are loaded, so no earlier
                 ' value carries over.
@@ -293,8 +294,10 @@ Namespace SalesOrderLine_Report.Details
                 ' Set the values for any selectors.
                 FilterSalesOrderIDFilterSelector_SetDisplayValue()
 
+                Finally
                 ' Resume control events.
                 WFSV.IsSuppressEvents = False
+                End Try
 
                 ' Set the enabled status of the Filter Button.
                 If _cfg.DataBinder.Filters_IsValid() Then
