@@ -266,7 +266,7 @@ Public Class Configuration
         If currentIndex > limit Then Return Nothing
 
         Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
-        If (nextControl IsNot Nothing) AndAlso (Not nextControl.TabStop) Then Return GetNextControl(nextControl, True, currentIndex, limit)
+        If (nextControl IsNot Nothing) AndAlso (Not nextControl.TabStop) Then Return GetNextControl(nextControl, isForward, currentIndex, limit)
 
         Return nextControl
     End Function
