@@ -269,12 +269,12 @@ Namespace SalesOrderLine_ServiceContractReq.Details
         Else
           App.MainForm.ExpandFilterPanel(IsContentShowing)
         End If
-        Fields.Tabs.ResumeDrawing()
       Catch ex As ScreenDataException
         SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
       Catch ex As Exception
         SetAbortAndClose(ex)
       Finally
+        Fields.Tabs.ResumeDrawing()
         ' Only non-validation aborts reset the dirty flag and report a critical error. A
         ' validation abort leaves the screen as it is.
         If IsAbortAndClose Then
@@ -344,7 +344,7 @@ Namespace SalesOrderLine_ServiceContractReq.Details
         'Recursively iterate over all non TabStop controls till we find a control that can accept focus.
         'We use this when we need to continue selecting the next control when the next control is a non tabstop control
         'e.g Label
-        nextControl = GetNextControl(nextControl, True, currentIndex, limit)
+        nextControl = GetNextControl(nextControl, isForward, currentIndex, limit)
       End If
 
       Return nextControl
