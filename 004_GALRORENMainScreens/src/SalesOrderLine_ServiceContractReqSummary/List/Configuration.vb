@@ -247,7 +247,7 @@ Namespace SalesOrderLine_ServiceContractReqSummary.List
             Dim returnCtrl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
             ' Controls without TabStop are skipped by searching again from them.
             If returnCtrl IsNot Nothing AndAlso Not returnCtrl.TabStop Then
-                Return GetNextControl(returnCtrl, True, currentIndex, limit)
+                Return GetNextControl(returnCtrl, isForward, currentIndex, limit)
             End If
 
             Return returnCtrl
