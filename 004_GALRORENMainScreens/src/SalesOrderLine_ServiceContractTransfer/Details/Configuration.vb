@@ -285,7 +285,7 @@ Public Class Configuration
         Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
         If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
-            Return GetNextControl(nextControl, True, currentIndex, limit)
+            Return GetNextControl(nextControl, isForward, currentIndex, limit)
         Else
             Return nextControl
         End If
