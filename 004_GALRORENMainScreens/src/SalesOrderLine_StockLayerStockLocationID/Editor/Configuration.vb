@@ -328,7 +328,7 @@ Public Class Configuration
         If currentIndex > limit Then Return Nothing
         Dim MyControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
         If MyControl IsNot Nothing AndAlso Not MyControl.TabStop Then
-            Return GetNextControl(MyControl, True, currentIndex, limit)
+            Return GetNextControl(MyControl, isForward, currentIndex, limit)
         Else
             Return MyControl
         End If
