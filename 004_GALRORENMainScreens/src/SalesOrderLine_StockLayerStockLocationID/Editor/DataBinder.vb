@@ -110,7 +110,12 @@ Namespace SalesOrderLine_StockLayerStockLocationID.Editor
 
                 ' When no line ID is set, the cached row becomes Nothing. Every read from the
                 ' cache below is guarded by HasValue for that reason.
-                LoadScreenData()
+                Try
+                    LoadScreenData()
+                Catch
+                    WFSV.IsSuppressEvents = False
+                    Throw
+                End Try
 
                 ' The abort check runs after the load but before any cached value is read. Exiting
                 ' here leaves the fields as they were, with only event suppression undone.
