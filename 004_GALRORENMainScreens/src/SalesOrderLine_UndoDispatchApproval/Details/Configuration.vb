@@ -263,12 +263,12 @@ Namespace SalesOrderLine_UndoDispatchApproval.Details
         ' Collapses the filter panel only when content is showing and auto-collapse is on.
         ' Otherwise it is expanded.
         If IsContentShowing AndAlso Settings.WFSV.IsAutoCollapseFilterPanel Then RalnoRo.WinForms.Base.App.MainForm.CollapseFilterPanel(IsContentShowing) Else RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(IsContentShowing)
-        Fields.Tabs.ResumeDrawing()
       Catch ex As Structures.ScreenDataException
         SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
       Catch ex As Exception
         SetAbortAndClose(ex)
       Finally
+        Fields.Tabs.ResumeDrawing()
         ' On abort outside validation, the dirty flag is cleared and permissions are reapplied
         ' before the critical error is raised.
         If IsAbortAndClose AndAlso IsNotValidation Then
@@ -323,7 +323,7 @@ Namespace SalesOrderLine_UndoDispatchApproval.Details
         Return Nothing
       Else
         Dim _nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
-        If Not _nextControl Is Nothing AndAlso Not _nextControl.TabStop Then Return GetNextControl(_nextControl, True, currentIndex, limit) Else Return _nextControl
+        If Not _nextControl Is Nothing AndAlso Not _nextControl.TabStop Then Return GetNextControl(_nextControl, isForward, currentIndex, limit) Else Return _nextControl
       End If
     End Function
 
