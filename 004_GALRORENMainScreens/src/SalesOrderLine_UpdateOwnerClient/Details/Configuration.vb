@@ -384,7 +384,7 @@ Namespace SalesOrderLine_UpdateOwnerClient.Details
 			' or Nothing is found.
 			If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
 
-				Return GetNextControl(nextControl, True, currentIndex, limit)
+				Return GetNextControl(nextControl, isForward, currentIndex, limit)
 
 			Else
 
