@@ -316,7 +316,7 @@ Partial Public Class Configuration
 		Else
 			Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 			If Not nextControl Is Nothing AndAlso Not nextControl.TabStop Then
-				Return GetNextControl(nextControl, True, currentIndex, limit)
+				Return GetNextControl(nextControl, isForward, currentIndex, limit)
 			Else
 				Return nextControl
 			End If
