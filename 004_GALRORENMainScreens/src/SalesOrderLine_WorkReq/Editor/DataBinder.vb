@@ -72,6 +72,7 @@ Public Class DataBinder
             ' to loaded values as if the user had typed them. Every return path has to set this
             ' back to False; the abort exit and the end of the method both do.
             WFSV.IsSuppressEvents = True
+            Try
             ' The full reset runs only on the first refresh. Later refreshes keep the current
             ' SalesOrderLineID, which may have been set by Main_Save, and reload from it.
             If Not _cfg.IsInitialised Then
@@ -432,6 +433,9 @@ Public Class DataBinder
             ' Assignments made during the refresh are not user edits. Clearing IsDirty here stops
             ' a freshly loaded screen from reporting unsaved changes.
             Me.IsDirty = False
+            Finally
+                WFSV.IsSuppressEvents = False
+            End Try
         End With
 
     End Sub
