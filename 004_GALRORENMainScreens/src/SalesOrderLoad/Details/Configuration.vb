@@ -277,7 +277,10 @@ Public Class Configuration
           End If
           ' An abort raised while loading the grids ends the refresh here, and Finally still
           ' reports it.
-          If IsAbortAndClose Then Return
+          If IsAbortAndClose Then
+            Fields.Tabs.ResumeDrawing()
+            Return
+          End If
       End Select
 
       ' Change the sub title label in the header - Optional
