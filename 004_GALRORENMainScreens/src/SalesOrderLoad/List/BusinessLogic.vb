@@ -58,7 +58,7 @@ Public Class BusinessLogic
   Public Sub ExportReportButton_Click(sender As Object, e As EventArgs)
     Dim cmpFIELDS = _cfg.Fields
     Try
-      Dim rpt As IReport = New Excel.Report(cmpFIELDS.LoadNoFilterTextBox.Value, cmpFIELDS.FilterSalesOrderLoadStatusIDFilterComboBox.SelectedValue, cmpFIELDS.LoadTypeIDFilterComboBox.SelectedValue, cmpFIELDS.HaulierTypeIDFilterComboBox.SelectedValue, cmpFIELDS.HaulierIDFilterComboBox.SelectedValue, cmpFIELDS.FilterConsignmentClientIDFilterComboBox.SelectedValue, cmpFIELDS.FilterSalesOrderID)
+      Dim rpt As IReport = New Excel.Report(cmpFIELDS.LoadNoFilterTextBox.Value, cmpFIELDS.FilterSalesOrderLoadStatusIDFilterComboBox.SelectedValue, cmpFIELDS.LoadTypeIDFilterComboBox.SelectedValue, cmpFIELDS.HaulierTypeIDFilterComboBox.SelectedValue, cmpFIELDS.HaulierIDFilterComboBox.SelectedValue, cmpFIELDS.FilterConsignmentClientIDFilterComboBox.SelectedValue, cmpFIELDS.FilterSalesOrderID, cmpFIELDS.ScheduledDeliveryDateFromFilterDatePicker.Value, cmpFIELDS.ScheduledDeliveryDateToFilterDatePicker.Value)
       Dim rptUtil As New ReportHelper(rpt)
       ' A false result from OpenAsExcel carries its own error message and is shown to the user,
       ' not thrown.

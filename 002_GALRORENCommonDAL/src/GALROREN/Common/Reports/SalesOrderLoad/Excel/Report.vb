@@ -24,6 +24,8 @@ Public Class Report : Implements IReport
 	Private ReadOnly _haulierID As Integer?
 	Private ReadOnly _filterConsignmentClientID As Integer?
 	Private ReadOnly _filterSalesOrderID As Integer?
+	Private ReadOnly _scheduledDeliveryDateFrom As Date?
+	Private ReadOnly _scheduledDeliveryDateTo As Date?
 	Private ReadOnly _salesOrderLoad_ListCacheItem As CacheItem
 	Public ReadOnly Property DocumentFileName As String Implements IReport.DocumentFileName
 	Public Sub New(
@@ -33,7 +35,9 @@ Public Class Report : Implements IReport
 		ByVal HaulierTypeID As Integer?,
 		ByVal HaulierID As Integer?,
 		ByVal FilterConsignmentClientID As Integer?,
-		ByVal FilterSalesOrderID As Integer?)
+		ByVal FilterSalesOrderID As Integer?,
+		ByVal ScheduledDeliveryDateFrom As Date?,
+		ByVal ScheduledDeliveryDateTo As Date?)
 
 		Me.DocumentFileName = "Consignment Loads Report"
 
@@ -44,6 +48,8 @@ Public Class Report : Implements IReport
 		Me._haulierID = HaulierID
 		Me._filterConsignmentClientID = FilterConsignmentClientID
 		Me._filterSalesOrderID = FilterSalesOrderID
+		Me._scheduledDeliveryDateFrom = ScheduledDeliveryDateFrom
+		Me._scheduledDeliveryDateTo = ScheduledDeliveryDateTo
 
 		' These arguments are positional and in a different order from the constructor's
 		' parameters. Every filter is Integer?, so a swapped pair still compiles and silently
@@ -55,7 +61,9 @@ Public Class Report : Implements IReport
 			Me._loadNo,
 			Me._loadTypeID,
 			Me._filterConsignmentClientID,
-			Me._filterSalesOrderLoadStatusID)
+			Me._filterSalesOrderLoadStatusID,
+			Me._scheduledDeliveryDateFrom,
+			Me._scheduledDeliveryDateTo)
 
 		' Throwing here means no Report instance exists with unusable data, which is why
 		' GenerateReport reads Data without checking Success.
