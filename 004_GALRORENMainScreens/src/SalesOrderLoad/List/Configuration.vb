@@ -317,7 +317,7 @@ Namespace SalesOrderLoad.List
             nextControl = Me.Screen.GetNextControl(currentControl, isForward)
             ' Nothing from the screen means there is no further control, and it is returned as is.
             If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-                Return GetNextControl(nextControl, True, currentIndex, limit)
+                Return GetNextControl(nextControl, isForward, currentIndex, limit)
             Else
                 Return nextControl
             End If
