@@ -169,6 +169,7 @@ Public Class DataBinder
         ' Stops change handlers from firing while filters are cleared and combos are
         ' re-initialised. It must be turned back on at 188.
         WFSV.IsSuppressEvents = True
+        Try
 
         ' Filters are cleared only on the first load; later refreshes keep what the user chose.
         If _cfg.IsInitialised = False Then
@@ -218,7 +219,9 @@ Public Class DataBinder
         'FilterSalesOrderIDFilterSelector
         FilterSalesOrderIDFilterSelector_SetDisplayValue()
 
-        WFSV.IsSuppressEvents = False
+        Finally
+            WFSV.IsSuppressEvents = False
+        End Try
 
         ' Checked after suppression is lifted; out of range filter values remove the filter
         ' button, so no load can run with them.
