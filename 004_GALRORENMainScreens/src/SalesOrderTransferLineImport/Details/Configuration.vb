@@ -301,7 +301,7 @@ Namespace SalesOrderTransferLineImport.Details
                 Dim result As Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
                 If result IsNot Nothing AndAlso Not result.TabStop Then
-                    Return GetNextControl(result, True, currentIndex, limit)
+                    Return GetNextControl(result, isForward, currentIndex, limit)
                 Else
                     Return result
                 End If
