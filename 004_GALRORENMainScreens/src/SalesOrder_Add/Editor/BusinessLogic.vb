@@ -539,17 +539,10 @@ Namespace SalesOrder_Add.Editor
                 ' only after it returns, so the totals below still run on the fields as saved.
                 If _cfg.IsCloseOnSave Then
                     _cfg.DialogForm.DialogResult = DialogResult.OK
-                Else
-                    ' With neither close nor reset on save, the screen refreshes before the totals
-                    ' are calculated.
-                    If Not _cfg.IsResetOnSave Then
-                        _cfg.IsInitialised = False
-                        _cfg.Refresh()
-                    End If
                 End If
             End If
 
-            ' Totals run only after Main_Save succeeds, and before the reset-on-save refresh
+            ' Totals run only after Main_Save succeeds, and before the refresh
             ' below, because SalesOrder_CalcTotals reads SalesOrderID from the fields and returns
             ' False without it.
             If doCalcTotals Then
@@ -559,7 +552,7 @@ Namespace SalesOrder_Add.Editor
             'Handle resetOnSave
             'No handling necessary if closeOnSave is lit and we could not save.
             If postActionsCompleted And preActionsCompleted Then
-                If _cfg.IsResetOnSave Then
+                If _cfg.IsResetOnSave OrElse Not _cfg.IsCloseOnSave Then
                     _cfg.IsInitialised = False
                     _cfg.Refresh()
                 End If
