@@ -242,11 +242,9 @@ Namespace SalesOrder_Delivery.Editor
                 ' returns, so the totals recalculation below still runs.
                 _cfg.DialogForm.DialogResult = DialogResult.OK
               ElseIf Not _cfg.IsResetOnSave Then
-                ' When the dialog stays open, clearing IsInitialised makes Refresh reload the
-                ' saved order from the database.
-                _cfg.IsInitialised = False
+                ' When the dialog stays open, the refresh below reloads the saved order from
+                ' the database.
                 _cfg.SpawnParameters.SalesOrderID = .SalesOrderID
-                _cfg.Refresh()
               End If
             End If
 
@@ -256,9 +254,9 @@ Namespace SalesOrder_Delivery.Editor
               _cfg.BusinessLogic.SalesOrder_CalcTotals()
             End If
 
-            ' The reset refresh runs after the totals recalculation, so it reloads the
+            ' The reset or reload refresh runs after the totals recalculation, so it reloads the
             ' recalculated order.
-            If isSaved And IS_DIRTY_CHANGE_REQUIRED AndAlso _cfg.IsResetOnSave = True Then
+            If isSaved And IS_DIRTY_CHANGE_REQUIRED AndAlso (_cfg.IsResetOnSave = True OrElse Not _cfg.IsCloseOnSave) Then
               _cfg.IsInitialised = False
               _cfg.Refresh()
             End If
