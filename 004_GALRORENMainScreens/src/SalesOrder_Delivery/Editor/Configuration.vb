@@ -247,7 +247,7 @@ Namespace SalesOrder_Delivery.Editor
       End If
       Dim ctl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
       If Not ctl Is Nothing AndAlso Not ctl.TabStop Then
-        Return GetNextControl(ctl, True, currentIndex:=currentIndex, limit:=limit)
+        Return GetNextControl(ctl, isForward, currentIndex:=currentIndex, limit:=limit)
       Else
         Return ctl
       End If
