@@ -54,7 +54,12 @@ Namespace SalesOrder_Delivery.Editor
         End If
 
         'Load the Screen Data
-        LoadScreenData()
+        Try
+          LoadScreenData()
+        Catch
+          RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+          Throw
+        End Try
 
         ' This early exit must restore events itself, or they stay suppressed after the screen
         ' closes.
