@@ -251,7 +251,7 @@ Namespace ServiceContract.Editor
       found = Screen.GetNextControl(currentControl, isForward)
 
       If found IsNot Nothing AndAlso Not found.TabStop Then
-        found = GetNextControl(found, True, currentIndex, limit)
+        found = GetNextControl(found, isForward, currentIndex, limit)
       End If
 
       Return found
