@@ -36,6 +36,7 @@ Namespace ServiceContract.Editor
         ' Events are suppressed so that setting values here does not run the change handlers as if
         ' the user had made edits.
         Settings.IsSuppressEvents = True
+        Try
 
         ' Fields are cleared only on the first load. Later refreshes keep whatever the user has
         ' typed.
@@ -184,6 +185,10 @@ Namespace ServiceContract.Editor
         ' Values loaded from data are not user edits, so the dirty flag is cleared.
         Settings.IsSuppressEvents = False
         IsDirty = False
+
+        Finally
+          Settings.IsSuppressEvents = False
+        End Try
 
       End With
 
