@@ -201,8 +201,6 @@ Partial Public Class Configuration
 				App.MainForm.ExpandFilterPanel(IsContentShowing)
 			End If
 
-			Fields.Tabs.ResumeDrawing()
-
 		Catch exception As ScreenDataException
 			SetAbortAndClose(exception, exception.Message, exception.ParameterText, exception.UserErrorMessage, Nothing)
 			Exit Sub
@@ -212,6 +210,7 @@ Partial Public Class Configuration
 			Exit Sub
 
 		Finally
+			Fields.Tabs.ResumeDrawing()
 			If IsAbortAndClose AndAlso IsNotValidation Then
 				MainForm.ScreenCriticalError(configuration:=Me)
 			End If
@@ -264,7 +263,7 @@ Partial Public Class Configuration
 		If nextControl Is Nothing OrElse nextControl.TabStop Then
 			Return nextControl
 		Else
-			Return GetNextControl(nextControl, True, currentIndex, limit)
+			Return GetNextControl(nextControl, isForward, currentIndex, limit)
 		End If
 	End Function
 
