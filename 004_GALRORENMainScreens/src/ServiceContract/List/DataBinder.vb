@@ -72,7 +72,7 @@ Namespace ServiceContract.List
                             If Not MatchingRows.Any Then
                                 ' Can't find the row in the new data, perhaps it was deleted, even though hasChanged is True, so report it to sender
                                 Dim ErrorText = r.Field(Of String)(Fields.Grid_Columns.COLUMN_ERRORTEXT.ColumnName)
-                                AffectedRowIdentifiers.Add($"{Fields.Grid_Columns.ServiceContractID.ColumnName}: {ServiceContractID}{vbNewLine}{If(ErrorText.Substring(ErrorText.IndexOf("*"c)) & vbNewLine, "")}")
+                                AffectedRowIdentifiers.Add($"{Fields.Grid_Columns.ServiceContractID.ColumnName}: {ServiceContractID}{vbNewLine}{If(ErrorText IsNot Nothing AndAlso ErrorText.IndexOf("*"c) >= 0, ErrorText.Substring(ErrorText.IndexOf("*"c)) & vbNewLine, "")}")
                             Else
                                 ' Row found
                                 dt.Rows(dt.Rows.IndexOf(MatchingRows(0))).ItemArray = r.ItemArray
@@ -134,6 +134,7 @@ Namespace ServiceContract.List
             ' Filter values and lists change below without firing change handlers; suppression is
             ' lifted before the validation check so it runs normally.
             WFSV.IsSuppressEvents = True
+            Try
 
             If Not _cfg.IsInitialised Then
                 f.ClientIDFilterComboBox.SelectedValue = Nothing
@@ -171,7 +172,9 @@ Namespace ServiceContract.List
                 f.IsActiveFilterCheckBox.IsChecked = True
             End If
 
+            Finally
             WFSV.IsSuppressEvents = False
+            End Try
 
             If _cfg.DataBinder.Filters_IsValid Then
                 f.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = PermissionType.Editable
