@@ -741,7 +741,7 @@ Public Class BusinessLogic
                 App.MainForm.SetNonActiveWindows(currentLeftMenuPermissionType)
 
                 App.MainForm.LeftMenu.ControlPermissions.ModalPermissionType = currentLeftMenuPermissionType
-                App.MainForm.TopMenu.ControlPermissions.ModalPermissionType = currentLeftMenuPermissionType
+                App.MainForm.TopMenu.ControlPermissions.ModalPermissionType = currentTopMenuPermissionType
 
 
                 .ClientIDFilterComboBox.ControlPermissions.ModalPermissionType = currentLeftMenuPermissionType
