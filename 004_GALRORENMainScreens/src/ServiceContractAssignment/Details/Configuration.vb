@@ -276,7 +276,7 @@ Namespace ServiceContractAssignment.Details
       If c IsNot Nothing AndAlso Not c.TabStop Then
         ' use recursion with an incremented index to hop over controls that won't have focus
         Return GetNextControl(currentControl:=c,
-                              isForward:=True,
+                              isForward:=isForward,
                               currentIndex:=currentIndex,
                               limit:=limit)
       End If
