@@ -90,7 +90,7 @@ Public Class DataBinder
                             ' The saved row's key is no longer in the fresh list, so its error
                             ' text from the first "*" onward is collected for the message shown
                             ' below.
-                            savedErrorRows.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.ServiceContractAssignmentID.ColumnName, screenRowPK, vbCrLf, If(errStr.Substring(errStr.IndexOf("*"c)) & vbCrLf, "")))
+                            savedErrorRows.Add(String.Format("{0}: {1}{2}{3}", Fields.Grid_Columns.ServiceContractAssignmentID.ColumnName, screenRowPK, vbCrLf, If(errStr IsNot Nothing AndAlso errStr.IndexOf("*"c) >= 0, errStr.Substring(errStr.IndexOf("*"c)) & vbCrLf, "")))
                             Continue For
                         End If
                         Dim newerRow = newerRows.First()
@@ -152,6 +152,7 @@ Public Class DataBinder
         ' Setting the filter values and lists below would otherwise raise change events part-way
         ' through this rebuild.
         WFSV.IsSuppressEvents = True
+        Try
 
         ' All filters are cleared on the first load only. Later calls keep the user's choices.
         If Not _cfg.IsInitialised Then
@@ -219,7 +220,9 @@ Public Class DataBinder
             cnt.ModelGroupIDFilterComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly
         End If
 
+        Finally
         WFSV.IsSuppressEvents = False
+        End Try
 
         ' The filter button can only be used once the required filters are set.
         If _cfg.DataBinder.Filters_IsValid Then
