@@ -263,7 +263,7 @@ Namespace ServiceContractAssignment.Editor
       Else
         Dim parent As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
         If parent IsNot Nothing AndAlso parent.TabStop = False Then
-          Return GetNextControl(parent, True, currentIndex, limit)
+          Return GetNextControl(parent, isForward, currentIndex, limit)
         Else
           Return parent
         End If
