@@ -289,7 +289,7 @@ Public Class Configuration
 
     Dim ctl As Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
     ' A control that is not a tab stop is skipped by recursing from it.
-    If ctl IsNot Nothing AndAlso ctl.TabStop = False Then Return GetNextControl(ctl, True, currentIndex, limit)
+    If ctl IsNot Nothing AndAlso ctl.TabStop = False Then Return GetNextControl(ctl, isForward, currentIndex, limit)
     Return ctl
 
   End Function
