@@ -45,6 +45,7 @@ Namespace ServiceItemFailureCategory.Editor
 				' trigger handlers or mark the screen dirty. Every exit from this method has to
 				' turn them back on.
 				WFSV.IsSuppressEvents = True
+				Try
 
 				' This runs only on the first load. It clears every field and then takes the
 				' category ID from the spawn parameters. Later refreshes of a new category keep
@@ -139,9 +140,11 @@ Namespace ServiceItemFailureCategory.Editor
 				If .ServiceItemFailureCategoryID IsNot Nothing Then .IsInvoiceAsPaintRepairCannisterCheckBox.IsChecked = SCREENDATA.CacheItem.GetSingleValue(Of Boolean)(Silos.ServiceItemFailureCategory.Fields.ISINVOICEASPAINTREPAIRCANNISTER)
 				If .ServiceItemFailureCategoryID Is Nothing AndAlso .FailureCategoryIDComboBox.SelectedValue IsNot Nothing Then .IsInvoiceAsPaintRepairCannisterCheckBox.IsChecked = APSV.DataLayer.FailureCategory_List.[Get](.FailureCategoryIDComboBox.SelectedValue, False, Nothing, Nothing).GetSingleValue(Of Boolean)(Silos.FailureCategory_List.Fields.ISINVOICEASPAINTREPAIRCANNISTER)
 
-				WFSV.IsSuppressEvents = False
 				' Loading is not an edit, so clear the dirty flag after the values are in.
 				Me.IsDirty = False
+				Finally
+				WFSV.IsSuppressEvents = False
+				End Try
 			End With
 
 		End Sub
