@@ -260,13 +260,13 @@ Namespace StockLocationMovement.List
           RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(IsContentShowing)
         End If
 
-        Fields.Tabs.ResumeDrawing()
-
       Catch ex As Structures.ScreenDataException
         SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
       Catch ex As Exception
         SetAbortAndClose(ex)
       Finally
+        Fields.Tabs.ResumeDrawing()
+
         ' Aborts marked as validation are not raised as critical errors.
         If IsAbortAndClose AndAlso IsNotValidation Then
           My.Forms.MainForm.ScreenCriticalError(Me)
@@ -339,7 +339,7 @@ Namespace StockLocationMovement.List
 
       Dim ctl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
       If ctl IsNot Nothing AndAlso Not ctl.TabStop Then
-        Return GetNextControl(ctl, True, currentIndex, limit)
+        Return GetNextControl(ctl, isForward, currentIndex, limit)
       Else
         Return ctl
       End If
