@@ -152,6 +152,7 @@ Namespace StockLocationMovement.List
 			' Events are suppressed so that clearing values and refilling lists does not fire
 			' change handlers.
 			WFSV.IsSuppressEvents = True
+			Try
 
 			' Values are cleared only before the screen is initialised. Later calls keep the
 			' user's choices.
@@ -265,8 +266,10 @@ Namespace StockLocationMovement.List
 				f.ToStockLocationStockLocationIDFilterComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.Optional
 			End If
 
-			' Events are re-enabled before validation, which updates the validation label.
-			WFSV.IsSuppressEvents = False
+			Finally
+				' Events are re-enabled before validation, which updates the validation label.
+				WFSV.IsSuppressEvents = False
+			End Try
 
 			' The filter button is available only while the filters pass both the range checks and
 			' the at-least-one check.
