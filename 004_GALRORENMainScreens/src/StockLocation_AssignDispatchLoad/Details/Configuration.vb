@@ -276,7 +276,6 @@ Public Class Configuration
             Else
                 Base.App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
             End If
-            Me.Fields.Tabs.ResumeDrawing()
         Catch ex As ScreenDataException
             Me.SetAbortAndClose(ex, ex.Message.ToString(), ex.ParameterText, ex.UserErrorMessage, , , METHOD_NAME)
         Catch ex As Exception
@@ -286,6 +285,7 @@ Public Class Configuration
                            ,
                            , METHOD_NAME)
         Finally
+            Me.Fields.Tabs.ResumeDrawing()
             ' Validation aborts are excluded; for the rest, dirty is cleared and permissions
             ' reapplied before the critical error is reported.
             If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
@@ -352,7 +352,7 @@ Public Class Configuration
         Dim ctlTransObj As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
         If ctlTransObj IsNot Nothing AndAlso ctlTransObj.TabStop = False Then
             ' page down through transaction objects until control found.
-            Return Me.GetNextControl(ctlTransObj, True, currentIndex, limit)
+            Return Me.GetNextControl(ctlTransObj, isForward, currentIndex, limit)
         End If
 
 
