@@ -238,7 +238,7 @@ Public Class Configuration
         End If
         Dim nextControl As Windows.Forms.Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
         If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
-            Return GetNextControl(nextControl, True, currentIndex, limit)
+            Return GetNextControl(nextControl, isForward, currentIndex, limit)
         Else
             Return nextControl
         End If
