@@ -97,7 +97,7 @@ Namespace StockLocation_DeliveryPallet.List
       Select Case buttonName
 
         Case "GRID_EDITSALESORDERBUTTON"
-          If row.Value(Fields.Grid_Columns.StockLocationID) IsNot Nothing Then
+          If row.Value(Fields.Grid_Columns.SalesOrderID) IsNot Nothing Then
             App.MainForm.OpenScreen(GetType(Screens.SalesOrder.Details.Configuration), New Screens.SalesOrder.Details.SpawnParameters With {.IsStockLocation_DeliveryPalletTab = True, .SalesOrderID = row.Value(Fields.Grid_Columns.SalesOrderID)}, False)
           End If
 
