@@ -269,14 +269,12 @@ Namespace StockLocation_DeliveryPallet.List
 					WinForms.Base.App.MainForm.ExpandFilterPanel(isContentShowing)
 				End If
 				
-				Me.Fields.Tabs.ResumeDrawing
-
-				
 			Catch scdex As ScreenDataException
 				SetAbortAndClose(scdex, scdex.Message, scdex.ParameterText, scdex.UserErrorMessage)
 			Catch ex As Exception
 				SetAbortAndClose(ex)
 			Finally
+				Me.Fields.Tabs.ResumeDrawing
 				If IsAbortAndClose AndAlso IsNotValidation Then
 					MainForm.ScreenCriticalError(Me)
 				End If
