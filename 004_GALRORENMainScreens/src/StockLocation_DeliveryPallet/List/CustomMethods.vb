@@ -39,15 +39,17 @@ Namespace StockLocation_DeliveryPallet.List
                 ' returned without a message.
                 If _result.Data.Rows(0).Field(Of Boolean)(Common.DAL.Silos.SalesOrder.Fields.HASALLDELIVERYPALLETCHECKEDIN) Then
                     ' AndAlso means the question is asked only when both flags are true.
-                    If _hasNoMissingSalesOrderLine AndAlso _hasNoForeignAssetSalesOrderOrderLine AndAlso RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowYesNo("Do you also want to Complete Check In for this Consignment Order?", False) = DialogResult.Yes Then
+                    If _hasNoMissingSalesOrderLine AndAlso _hasNoForeignAssetSalesOrderOrderLine Then
+                        If RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowYesNo("Do you also want to Complete Check In for this Consignment Order?", False) = DialogResult.Yes Then
                         Dim _checkInResult = Common.Helpers.APSV.DataLayer.SalesOrder_CheckIn.Execute(_salesOrderID, False)
                         If Not _checkInResult.Success Then Return New Common.Structures.CustomMethodError(_checkInResult, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Custom\StockLocation_DeliveryPallet.List\CustomMethods.vb", "SalesOrder_CheckIn")
                         ' Totals are recalculated only after the check-in succeeds. If this call
                         ' fails, the check-in has already run.
                         _checkInResult = Common.Helpers.APSV.DataLayer.SalesOrder_CalcTotals.Execute(_salesOrderID, Nothing, Nothing, Nothing, False, Nothing)
                         If Not _checkInResult.Success Then Return New Common.Structures.CustomMethodError(_checkInResult, "C:\ProjectsSVN\GALROREN\GALROREN.Main\Screens\Custom\StockLocation_DeliveryPallet.List\CustomMethods.vb", "SalesOrder_CheckIn")
+                        End If
                     Else
-                        ' This branch also runs when the user answers No.
+                        ' This branch runs only when an asset flag is false.
                         RalnoRo.WinForms.Helpers.MessageBoxHelper.ShowOK("There are missing or foreign Assets on the Consignment Order. Please ask an office administrator to complete check in", False)
                     End If
                 End If
