@@ -58,6 +58,8 @@ Public Class CustomMethods
                         ' The duplicate is recognised by the database message text. If that
                         ' wording changes, the failure falls through to the generic error below.
                         If result.ErrorMessage.Contains("Cannot insert duplicate key row in object 'dbo.StockLocation' with unique index 'IX_StockLocation'") Then
+                            Dim requeryResult As ICustomMethodResult = SetSuggestedStockLocationName(sender, e)
+                            If Not requeryResult.Success Then Return requeryResult
                             If Not .SuggestedDispatchPalletStockLocationID.HasValue Then
                                 Return New CustomMethodError(String.Format("{0} creating a new Dispatch Pallet. Please try again", "An error occurred while"))
                             Else
