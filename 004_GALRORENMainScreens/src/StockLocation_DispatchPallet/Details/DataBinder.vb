@@ -55,6 +55,7 @@ Namespace StockLocation_DispatchPallet.Details
         ' Events stay suppressed while controls are filled, so setting values does not run change
         ' handlers. Every exit from this method must set the flag back to False.
         WFSV.IsSuppressEvents = True
+        Try
 
         If Not _cfg.IsInitialised Then
           .DispatchPalletStockLocationID = Nothing
@@ -88,8 +89,8 @@ Namespace StockLocation_DispatchPallet.Details
         LoadScreenData()
 
         If _cfg.IsAbortAndClose Then
-          ' Events are re-enabled before the early exit. Otherwise they would stay suppressed,
-          ' because the reset at the end of this method is skipped.
+          ' Events are re-enabled before the early exit. The Finally block at the end of this
+          ' method also resets them.
           WFSV.IsSuppressEvents = False
           Exit Sub
         End If
@@ -188,7 +189,9 @@ Namespace StockLocation_DispatchPallet.Details
           .StockLocationStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Silos.StockLocation_DispatchPallet.Fields.STOCKLOCATIONSTOCKLOCATIONNAME, True)
         End If
 
+        Finally
         WFSV.IsSuppressEvents = False
+        End Try
 
         ' Values loaded here count as unchanged, so the screen is clean after every refresh.
         IsDirty = False
