@@ -310,8 +310,8 @@ Public Class Fields
         ' above has no caption.
         StockLocation_DispatchLayerGrid_Columns.StockLocationName = New Grids.GridColumn(StockLocation_DispatchLayerList.Fields.STOCKLOCATIONNAME, Grids.ColumnType.Text, "Layer", Nothing, PinnedColumnPosition.None, PermissionType.ReadOnly, , , , , 75, , , "Dispatch Pallets")
         ' The header splits across two lines through vbNewLine. "n0" groups thousands and drops
-        ' decimals, so 1500 shows as 1,500. The summary type is Count.
-        StockLocation_DispatchLayerGrid_Columns.AssetCount = New Grids.GridColumn(StockLocation_DispatchLayerList.Fields.ASSETCOUNT, Grids.ColumnType.Number, "No of" & vbNewLine & "Assets", 60, PinnedColumnPosition.None, PermissionType.ReadOnly, , , , , , , , "Dispatch Pallets", Grids.ColumnSummaryType.Count, "n0", , , Drawing.ContentAlignment.MiddleRight, , , , "n0", "n0")
+        ' decimals, so 1500 shows as 1,500. The summary type is Sum.
+        StockLocation_DispatchLayerGrid_Columns.AssetCount = New Grids.GridColumn(StockLocation_DispatchLayerList.Fields.ASSETCOUNT, Grids.ColumnType.Number, "No of" & vbNewLine & "Assets", 60, PinnedColumnPosition.None, PermissionType.ReadOnly, , , , , , , , "Dispatch Pallets", Grids.ColumnSummaryType.Sum, "n0", , , Drawing.ContentAlignment.MiddleRight, , , , "n0", "n0")
         StockLocation_DispatchLayerGrid_Columns.AssetTypeName = New Grids.GridColumn(StockLocation_DispatchLayerList.Fields.ASSETTYPENAME, Grids.ColumnType.Text, "Asset Type", , PinnedColumnPosition.None, PermissionType.ReadOnly, , , , , 25, , , "Dispatch Pallets")
         ' IsActive is also the final argument of GridDropdownButton, so it must be assigned before
         ' that column.
