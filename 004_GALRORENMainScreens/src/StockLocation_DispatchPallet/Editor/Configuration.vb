@@ -224,7 +224,7 @@ Namespace StockLocation_DispatchPallet.Editor
 
             'Nest through Controls
             If Not nextControl Is Nothing AndAlso Not nextControl.TabStop Then
-                Return GetNextControl(nextControl, True, currentIndex:=currentIndex, limit:=limit)
+                Return GetNextControl(nextControl, isForward, currentIndex:=currentIndex, limit:=limit)
             Else
                 Return nextControl
             End If
