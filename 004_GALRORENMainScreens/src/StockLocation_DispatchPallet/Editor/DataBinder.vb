@@ -41,6 +41,7 @@ Namespace StockLocation_DispatchPallet.Editor
 				' Events stay suppressed while controls are filled from code so change handlers do
 				' not fire; every exit path has to turn them back on.
 				WFSV.IsSuppressEvents = True
+				Try
 
 				' On the first load, clear all values so nothing is left over from an earlier use
 				' of these fields.
@@ -87,7 +88,9 @@ Namespace StockLocation_DispatchPallet.Editor
 					.ParentStockLocationNameTextBox.Value = SCREENDATA.CacheItem.GetSingleValue(Of String)(Common.DAL.Silos.StockLocation_DispatchPallet.Fields.ParentStockLocationName, True)
 				End If
 
-				WFSV.IsSuppressEvents = False
+				Finally
+					WFSV.IsSuppressEvents = False
+				End Try
 				' Filling from code is not a user edit, so the screen starts clean.
 				IsDirty = False
 
