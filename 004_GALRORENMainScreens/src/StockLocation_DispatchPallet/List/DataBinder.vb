@@ -129,6 +129,7 @@ Namespace StockLocation_DispatchPallet.List
             ' Stops the value changes below from firing change handlers while the filters are
             ' rebuilt.
             WFSV.IsSuppressEvents = True
+            Try
             ' Defaults are applied only before the screen is initialised. Later calls keep the
             ' user's current selections.
             If _cfg.IsInitialised = False Then
@@ -194,7 +195,9 @@ Namespace StockLocation_DispatchPallet.List
             End If
 
             'Check Filters valid and set button image
-            WFSV.IsSuppressEvents = False
+            Finally
+                WFSV.IsSuppressEvents = False
+            End Try
             ' Checked after events are re-enabled so the button reflects the final filter values.
             If _cfg.DataBinder.Filters_IsValid Then
                 screenFields.FilterPanelFilterButton.ControlPermissions.ModalPermissionType = RalnoRo.WinForms.Security.PermissionType.Editable
