@@ -326,7 +326,7 @@ Namespace StockLocation_HandlingUnit.Details
             Dim ctl As Control = Screen.GetNextControl(currentControl, isForward)
 
             If ctl IsNot Nothing AndAlso ctl.TabStop = False Then
-                Return GetNextControl(ctl, True, currentIndex, limit)
+                Return GetNextControl(ctl, isForward, currentIndex, limit)
             Else
                 Return ctl
             End If
