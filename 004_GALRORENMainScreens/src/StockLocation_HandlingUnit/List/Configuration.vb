@@ -228,12 +228,12 @@ Namespace StockLocation_HandlingUnit.List
                     App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
                 End If
 
-                Me.Fields.Tabs.ResumeDrawing()
             Catch ex As ScreenDataException
                 Me.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
             Catch ex As Exception
                 Me.SetAbortAndClose(ex)
             Finally
+                Me.Fields.Tabs.ResumeDrawing()
                 ' this is called whether is screen failed to load
                 If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
                     ' show critical error
@@ -289,7 +289,7 @@ Namespace StockLocation_HandlingUnit.List
             Else
                 Dim nextControl As Control = Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
                 If Not nextControl Is Nothing AndAlso nextControl.TabStop = False Then
-                    Return Me.GetNextControl(currentControl:=nextControl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+                    Return Me.GetNextControl(currentControl:=nextControl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
                 Else
                     Return nextControl
                 End If
