@@ -144,6 +144,7 @@ Namespace StockLocation_HandlingUnit.List
                 ' Events are suppressed while the filter values and lists are set, so these
                 ' changes do not trigger handlers.
                 WFSV.IsSuppressEvents = True
+                Try
 
                 'Set the auto filters if not initialised (first form load in this session)
                 If _cfg.IsInitialised = False Then
@@ -207,7 +208,9 @@ Namespace StockLocation_HandlingUnit.List
                     .ParentStockLocationIDFilterComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly
                 End If
 
-                WFSV.IsSuppressEvents = False
+                Finally
+                    WFSV.IsSuppressEvents = False
+                End Try
 
                 ' The filter button is shown only when at least one filter deviates from its
                 ' default.
