@@ -201,7 +201,7 @@ Public Class Configuration
 			Dim nextControl As System.Windows.Forms.Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
 			If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
-				Return GetNextControl(currentControl:=nextControl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+				Return GetNextControl(currentControl:=nextControl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
 			End If
 
 			Return nextControl
