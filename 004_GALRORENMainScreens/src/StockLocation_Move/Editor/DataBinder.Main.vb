@@ -48,7 +48,12 @@ Public Class DataBinder
 					.StockLocationID = _cfg.SpawnParameters.StockLocationID
 				End If
 
-				LoadScreenData()
+				Try
+					LoadScreenData()
+				Catch
+					WFSV.IsSuppressEvents = False
+					Throw
+				End Try
 
 				' Suppression is lifted before leaving, so an aborting screen does not keep events
 				' off.
