@@ -72,14 +72,14 @@ Namespace StockLocation_MoveStockCage.Editor
             }
 
             ' Save is tied to the same security group as the fields. The two name entry boxes use
-            ' ApplicationRead, while the current-placement boxes use ApplicationReadAndWrite.
+            ' ApplicationReadAndWrite, while the current-placement boxes use ApplicationRead.
             MainSaveButton.ControlPermissions.SecurityGroup = "Stock Location Move"
 
             ' The target and cage name boxes are both required and limited to 75 characters. Their
             ' "*" captions mark the required entry.
             ParentStockLocationNameTextBox = New NonMaskedTextBox() With {.Name = "ParentStockLocationNameTextBox", .IsRequired = True, .MaxLength = 75, .Height = 23}
             ParentStockLocationNameTextBox.ControlPermissions.SecurityGroup = "Stock Location Move"
-            ParentStockLocationNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ApplicationRead
+            ParentStockLocationNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ApplicationReadAndWrite
             ParentStockLocationNameTextBox_Label = New Label With
             {
                 .Caption = "Stock Location / Handling Unit: *"
@@ -87,7 +87,7 @@ Namespace StockLocation_MoveStockCage.Editor
             ParentStockLocationNameTextBox_Label.ControlPermissions.SecurityGroup = "Stock Location Move"
             StockLocationNameTextBox = New NonMaskedTextBox() With {.Name = "StockLocationNameTextBox", .IsRequired = True, .MaxLength = 75, .Height = 23}
             StockLocationNameTextBox.ControlPermissions.SecurityGroup = "Stock Location Move"
-            StockLocationNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ApplicationRead
+            StockLocationNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ApplicationReadAndWrite
             StockLocationNameTextBox_Label = New Label With
             {
                 .Caption = "Stock Cage: *"
@@ -98,7 +98,7 @@ Namespace StockLocation_MoveStockCage.Editor
             ' boxes.
             CurrentHandlingUnitStockLocationNameTextBox = New NonMaskedTextBox() With {.Name = "CurrentHandlingUnitStockLocationNameTextBox", .Height = 23}
             CurrentHandlingUnitStockLocationNameTextBox.ControlPermissions.SecurityGroup = "Stock Location Move"
-            CurrentHandlingUnitStockLocationNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ApplicationReadAndWrite
+            CurrentHandlingUnitStockLocationNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ApplicationRead
             CurrentHandlingUnitStockLocationNameTextBox_Label = New Label With
             {
                 .Caption = "Current Handling Unit:"
@@ -109,7 +109,7 @@ Namespace StockLocation_MoveStockCage.Editor
 
             CurrentLocationNameTextBox = New NonMaskedTextBox() With {.Name = "CurrentLocationNameTextBox", .Height = 23}
             CurrentLocationNameTextBox.ControlPermissions.SecurityGroup = "Stock Location Move"
-            CurrentLocationNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ApplicationReadAndWrite
+            CurrentLocationNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ApplicationRead
             CurrentLocationNameTextBox_Label = New Label With
             {
                 .Caption = "Current Location:"
@@ -120,7 +120,7 @@ Namespace StockLocation_MoveStockCage.Editor
 
             CurrentStockLocationStockLocationNameTextBox = New NonMaskedTextBox() With {.Name = "CurrentStockLocationStockLocationNameTextBox", .Height = 23}
             CurrentStockLocationStockLocationNameTextBox.ControlPermissions.SecurityGroup = "Stock Location Move"
-            CurrentStockLocationStockLocationNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ApplicationReadAndWrite
+            CurrentStockLocationStockLocationNameTextBox.ControlPermissions.DesignPermissionType = PermissionType.ApplicationRead
             CurrentStockLocationStockLocationNameTextBox_Label = New Label With
             {
                 .Caption = "Current Stock Location:"
