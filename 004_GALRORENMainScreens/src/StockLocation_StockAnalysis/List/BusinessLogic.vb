@@ -326,9 +326,9 @@ Public Class BusinessLogic
 			.LocationIDFilterComboBox.SelectedValue = Nothing
 			.ParentStockLocationStockLocationIDFilterComboBox.SelectedValue = Nothing
 			.ConsignmentClientIDFilterComboBox.SelectedValue = Nothing
-			' The cleared state is not all empty: mixed status becomes Nothing, assets becomes
-			' True, and both approval flags become False.
-			.HasMixedStatusFilterCheckBox.IsChecked = Nothing
+			' The cleared state is not all empty: mixed status becomes False, as on first load,
+			' assets becomes True, and both approval flags become False.
+			.HasMixedStatusFilterCheckBox.IsChecked = False
 			.HasAssetFilterCheckBox.IsChecked = True
 			.IsAllDestructionApprovedFilterCheckBox.IsChecked = False
 			.IsAllDispatchApprovedFilterCheckBox.IsChecked = False
