@@ -229,7 +229,6 @@ Namespace StockLocation_StockAnalysis.List
 				Else
 					App.MainForm.ExpandFilterPanel(IsContentShowing)
 				End If
-				Me.fields.Tabs.ResumeDrawing()
 
 			Catch ex As GALROREN.Common.Structures.ScreenDataException
 					SetAbortAndClose(ex, Message:=ex.Message, ParameterText:=ex.ParameterText, UserErrorMessage:=ex.UserErrorMessage)
@@ -237,6 +236,7 @@ Namespace StockLocation_StockAnalysis.List
 				Catch ex As Exception
 					SetAbortAndClose(ex)
 				Finally
+					Me.fields.Tabs.ResumeDrawing()
 					' Unlike Initialise, a critical error is raised here only when IsNotValidation
 					' is also set.
 					If IsAbortAndClose AndAlso IsNotValidation Then MainForm.ScreenCriticalError(Me)
@@ -312,7 +312,7 @@ Namespace StockLocation_StockAnalysis.List
 			If currentIndex > limit Then Return Nothing
 			Dim res As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 			If res IsNot Nothing AndAlso Not res.TabStop Then
-				Return Me.GetNextControl(currentControl:=res, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+				Return Me.GetNextControl(currentControl:=res, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
 			Else
 				Return res
 			End If
