@@ -109,6 +109,7 @@ Public Class DataBinder
         With _cfg.Fields
             ' Stops filter change handlers from firing while the controls are filled in code.
             RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = True
+            Try
 
             If Not _cfg.IsInitialised Then
                 .StockLocationNameFilterTextBox.Value = Nothing
@@ -158,7 +159,9 @@ Public Class DataBinder
                 .ParentStockLocationStockLocationIDFilterComboBox.ControlPermissions.DependencyPermissionType = Security.PermissionType.Visible
             End If
 
-            RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+            Finally
+                RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+            End Try
 
             ' The filter button is hidden until at least one filter is chosen.
             If _cfg.DataBinder.Filters_IsValid() Then
