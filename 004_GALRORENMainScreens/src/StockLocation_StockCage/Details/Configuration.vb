@@ -506,7 +506,7 @@ Namespace StockLocation_StockCage.Details
       Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
       If Not nextControl Is Nothing AndAlso Not nextControl.TabStop Then
-        Return GetNextControl(nextControl, True, currentIndex, limit)
+        Return GetNextControl(nextControl, isForward, currentIndex, limit)
       End If
 
       Return nextControl
