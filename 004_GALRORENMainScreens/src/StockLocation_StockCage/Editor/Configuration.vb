@@ -221,7 +221,7 @@ Public Class Configuration
         currentIndex += 1
         If currentIndex > limit Then Return Nothing
         Dim ctl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
-        If ctl IsNot Nothing AndAlso Not ctl.TabStop Then Return GetNextControl(ctl, True, currentIndex, limit)
+        If ctl IsNot Nothing AndAlso Not ctl.TabStop Then Return GetNextControl(ctl, isForward, currentIndex, limit)
         Return ctl
     End Function
 
