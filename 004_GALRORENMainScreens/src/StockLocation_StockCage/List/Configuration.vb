@@ -402,7 +402,7 @@ Public Class Configuration
 
     If Not nextControl Is Nothing AndAlso Not nextControl.TabStop Then
       'continue getting the next control until the end is reached, or a control that can be tabbed to is found.
-      Return GetNextControl(nextControl, True, currentIndex, limit)
+      Return GetNextControl(nextControl, isForward, currentIndex, limit)
     Else
       Return nextControl
     End If
