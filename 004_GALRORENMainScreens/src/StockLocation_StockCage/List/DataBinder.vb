@@ -173,6 +173,7 @@ Namespace StockLocation_StockCage.List
 
                 ' Suppress events
                 WFSV.IsSuppressEvents = True
+                Try
 
                 ' Do a full reset when not initialised
                 If Not _cfg.IsInitialised Then
@@ -314,8 +315,10 @@ Namespace StockLocation_StockCage.List
                     .StockCageModelGroupIDFilterComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly
                 End If
 
+                Finally
                 ' Enable events
                 WFSV.IsSuppressEvents = False
+                End Try
 
                 ' Set the modal permission depending on whether the filters are valid
                 If _cfg.DataBinder.Filters_IsValid Then
