@@ -256,7 +256,7 @@ Public Class View
         ' The fixed rows above sum to 1380 px: 19 label and control filters at 64 px each (1216)
         ' plus 4 checkbox filters at 41 px each (164). Adding, removing or resizing a filter
         ' changes that total. The section's 20 px top padding brings it to 1400.
-        Return New Panel(viewSections, 1385)
+        Return New Panel(viewSections, 1400)
     End Function
 End Class
 End Namespace
