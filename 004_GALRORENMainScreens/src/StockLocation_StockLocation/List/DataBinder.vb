@@ -123,6 +123,7 @@ Namespace StockLocation_StockLocation.List
             ' Events are suppressed while filters are set in code so these changes don't run their
             ' handlers. They are turned back on before the button state is set.
             RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = True
+            Try
             If Not _cfg.IsInitialised Then
                 f.LocationIDFilterComboBox.SelectedValue = Nothing
                 f.StockLocationNameFilterTextBox.Value = Nothing
@@ -152,7 +153,9 @@ Namespace StockLocation_StockLocation.List
                 f.IsActiveFilterCheckBox.IsChecked = True
             End If
 
-            RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+            Finally
+                RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = False
+            End Try
 
             ' The filter button is hidden until a location is chosen and both dates are in range.
             If _cfg.DataBinder.Filters_IsValid Then
