@@ -303,8 +303,8 @@ Namespace StockLocation_Summary.Details
 		End Sub
 
 		''' <summary>
-		''' There is no Try here, so a failed location read at the Throw below goes to the caller
-		''' rather than to SetAbortAndClose.
+		''' A failed location read at the Throw below goes to the caller rather than to
+		''' SetAbortAndClose.
 		''' </summary>
 		Public Sub RefreshMainFilters()
 			Dim f As Fields = _cfg.Fields
@@ -322,10 +322,16 @@ Namespace StockLocation_Summary.Details
 			End If
 
 			' Read the control data
-			FILTER_PANEL_DATA.LocationID_CACHEITEM = APSV.DataLayer.Location.Get(Nothing)
-			If Not FILTER_PANEL_DATA.LocationID_CACHEITEM.Success Then
-				Throw New ScreenDataException(FILTER_PANEL_DATA.LocationID_CACHEITEM, False)
-			End If
+			Try
+				FILTER_PANEL_DATA.LocationID_CACHEITEM = APSV.DataLayer.Location.Get(Nothing)
+				If Not FILTER_PANEL_DATA.LocationID_CACHEITEM.Success Then
+					Throw New ScreenDataException(FILTER_PANEL_DATA.LocationID_CACHEITEM, False)
+				End If
+			Catch
+				' Unsuppress any combobox change events
+				WFSV.IsSuppressEvents = False
+				Throw
+			End Try
 
 			' Populate the LocationID combobox
 			f.LocationIDFilterComboBox.Initialize(FILTER_PANEL_DATA.LocationID_CACHEITEM.Data, Location.Fields.LOCATIONID, Location.Fields.LOCATIONNAME)
