@@ -343,10 +343,9 @@ Namespace Stocktake.Details
     End Sub
     Friend Sub StocktakeItemGrid_RowDoubleClick(sender As Object, row As RalnoRo.WinForms.Controls.Grids.GridRow)
       With _cfg.Fields
-        ' AndAlso binds tighter than OrElse, so the IsNotDeliveryPallet check only gates the
-        ' read-only branch. With FULL permission the double-click always forwards, whatever that
-        ' column holds.
-        If (Fields.StocktakeItemGrid_Columns.EditStockLocation_HandlingUnitButton.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.FULL OrElse Fields.StocktakeItemGrid_Columns.EditStockLocation_HandlingUnitButton.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.RO AndAlso Fields.StocktakeItemGrid_Columns.EditStockLocation_HandlingUnitButton.IsDataAction = False AndAlso Fields.StocktakeItemGrid_Columns.EditStockLocation_HandlingUnitButton.ControlPermissions.IsModal = False AndAlso CBool(row.Value(Fields.StocktakeItemGrid_Columns.IsNotDeliveryPallet)) = True) Then
+        ' The IsNotDeliveryPallet check gates both permission branches, so a delivery pallet row
+        ' never forwards, whether the permission is FULL or read-only.
+        If (Fields.StocktakeItemGrid_Columns.EditStockLocation_HandlingUnitButton.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.FULL OrElse (Fields.StocktakeItemGrid_Columns.EditStockLocation_HandlingUnitButton.ControlPermissions.CurrentPermissionType = RalnoRo.WinForms.Security.PermissionType.RO AndAlso Fields.StocktakeItemGrid_Columns.EditStockLocation_HandlingUnitButton.IsDataAction = False AndAlso Fields.StocktakeItemGrid_Columns.EditStockLocation_HandlingUnitButton.ControlPermissions.IsModal = False)) AndAlso CBool(row.Value(Fields.StocktakeItemGrid_Columns.IsNotDeliveryPallet)) = True Then
           StocktakeItemGrid_ButtonClick(sender, "STOCKTAKEITEMGRID_EDITSTOCKLOCATION_HANDLINGUNITBUTTON", row)
         End If
       End With
