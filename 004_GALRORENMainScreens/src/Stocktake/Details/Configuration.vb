@@ -579,8 +579,6 @@ Namespace Stocktake.Details
           My.Forms.MainForm.RefreshMenuItems()
         End If
 
-        Me.Fields.Tabs.ResumeDrawing()
-
       Catch ex1 As GALROREN.Common.Structures.ScreenDataException
         SetAbortAndClose(ex1, ex1.Message, ex1.ParameterText, ex1.UserErrorMessage)
 
@@ -588,6 +586,8 @@ Namespace Stocktake.Details
         SetAbortAndClose(ex)
 
       Finally
+        Me.Fields.Tabs.ResumeDrawing()
+
         If IsAbortAndClose = True AndAlso
            IsNotValidation = True Then
           Me.DataBinder.IsDirty = False
