@@ -120,9 +120,10 @@ Namespace Stocktake.List
         Public Sub RefreshMainFilters()
             With _cfg.Fields
                 ' Events stay suppressed while filters are cleared and the lists are filled, so
-                ' setting values does not fire change handlers. They are re-enabled only after all
-                ' four lists are loaded.
+                ' setting values does not fire change handlers. They are re-enabled once all four
+                ' lists are loaded, or when a load fails.
                 WFSV.IsSuppressEvents = True
+                Try
 
                 ' Filters are cleared only on first load. Later refreshes keep the user's
                 ' selections.
@@ -163,7 +164,9 @@ Namespace Stocktake.List
                     If Not _cfg.SpawnParameters.HasSpawnCallValue Then .StocktakeStatusIDFilterComboBox.SelectedValue = 1
                 End If
 
-                WFSV.IsSuppressEvents = False
+                Finally
+                    WFSV.IsSuppressEvents = False
+                End Try
 
                 ' The filter button is allowed only while both date filters are in range.
                 If Me._cfg.DataBinder.Filters_IsValid Then
