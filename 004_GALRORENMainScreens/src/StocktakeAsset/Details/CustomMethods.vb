@@ -76,6 +76,7 @@ Namespace StocktakeAsset.Details
 
                 End If
             End With
+            _cfg.BusinessLogic.StocktakeStockLocationID_TextChanged(Nothing, Nothing)
 
             Return New CustomMethodSuccess
 

@@ -120,7 +120,7 @@ Namespace StocktakeAsset.Details
                 '== List & Multi Values Fields ==
                 '========================
 
-                If (.StocktakeID Is Nothing) AndAlso (.StocktakeStockLocationID IsNot Nothing) Then
+                If (.StocktakeID IsNot Nothing) AndAlso (.StocktakeStockLocationID IsNot Nothing) Then
                     .StocktakeStockLocationID_IsComplete = DataLayer.StocktakeStockLocation_SimpleList.Get(StocktakeStockLocationID:=.StocktakeStockLocationID) _
                                                          .GetSingleValue(Of Boolean)(StocktakeStockLocation_SimpleList.Fields.ISCOMPLETE)
                 End If
