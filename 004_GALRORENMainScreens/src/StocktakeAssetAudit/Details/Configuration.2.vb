@@ -264,7 +264,7 @@ Namespace StocktakeAssetAudit.Details
 			Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
 			If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-				Return GetNextControl(nextControl, True, currentIndex, limit)
+				Return GetNextControl(nextControl, isForward, currentIndex, limit)
 			End If
 
 			Return nextControl
