@@ -64,7 +64,12 @@ Namespace StocktakeAssetAudit.Details
                 End If
 
                 ' Load screen data (Cache Items etc)...
-                LoadScreenData()
+                Try
+                    LoadScreenData()
+                Catch
+                    WFSV.IsSuppressEvents = False
+                    Throw
+                End Try
                 ' Stop before reading SCREENDATA.CacheItem once the screen is aborting.
                 If _cfg.IsAbortAndClose Then
                     ' Suppression must be lifted on this early return as well, or later field
