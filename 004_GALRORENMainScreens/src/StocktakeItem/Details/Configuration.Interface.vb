@@ -256,7 +256,7 @@ Namespace StocktakeItem.Details
       ' the search.
       If nextControl IsNot Nothing AndAlso nextControl.TabStop = False Then
         'If the next control found has tabStop set to false, recurse this function again to find the next one
-        Return GetNextControl(nextControl, True, currentIndex, limit)
+        Return GetNextControl(nextControl, isForward, currentIndex, limit)
       Else
         Return nextControl
       End If
