@@ -228,7 +228,7 @@ Namespace StocktakeItem.Details
 
 							' Show the error column on the grid if unapplied row errors exist
 							If .StocktakeItemGrid.ErrorData.Rows.Count > rowErrors.Count Then
-								Fields.StocktakeItemGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.Hidden
+								Fields.StocktakeItemGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType = PermissionType.NoChange
 							Else
 								Fields.StocktakeItemGrid_Columns.COLUMN_ERRORBUTTON.ControlPermissions.DesignPermissionType =
 									PermissionType.Disabled
