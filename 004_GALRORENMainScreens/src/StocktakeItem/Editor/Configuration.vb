@@ -253,7 +253,7 @@ Namespace StocktakeItem.Editor
 
             Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
             If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-                Return GetNextControl(nextControl, True, currentIndex, limit)
+                Return GetNextControl(nextControl, isForward, currentIndex, limit)
             Else
                 Return nextControl
             End If
