@@ -312,21 +312,17 @@ Public Class BusinessLogic
                         ' here.
                         If _cfg.IsCloseOnSave Then
                             _cfg.DialogForm.DialogResult = System.Windows.Forms.DialogResult.OK
-                        Else
-                            ' Without reset-on-save, the screen is refreshed here, before PostSave
-                            ' reads the stocktake selection.
-                            If _cfg.IsResetOnSave = False Then
-                                _cfg.IsInitialised = False
-                                _cfg.Refresh()
-                            End If
                         End If
                     End If
                     ' PostSave runs after a successful save even when the dialog is about to close
-                    ' with OK. It runs before the reset-on-save refresh so that the recalculation
+                    ' with OK. It runs before any refresh so that the recalculation
                     ' reads the stocktake selected at save time.
                     If isSaved Then _cfg.BusinessLogic.PostSave()
                     If saveResult And isContinue Then
                         If _cfg.IsResetOnSave Then
+                            _cfg.IsInitialised = False
+                            _cfg.Refresh()
+                        ElseIf Not _cfg.IsCloseOnSave Then
                             _cfg.IsInitialised = False
                             _cfg.Refresh()
                         End If
