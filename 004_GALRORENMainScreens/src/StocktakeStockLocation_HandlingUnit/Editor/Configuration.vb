@@ -196,7 +196,7 @@ Public Class Configuration
         Dim nextControl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
         If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-            Return Me.GetNextControl(currentControl:=nextControl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+            Return Me.GetNextControl(currentControl:=nextControl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
         End If
 
         Return nextControl
