@@ -30,6 +30,7 @@ Public Class DataBinder
             ' Events stay suppressed for the whole load, so setting the combo value does not run
             ' its SelectedValueChanged handler; every return path must turn them back on.
             WFSV.IsSuppressEvents = True ' PREVENT EVENTS FROM FIRING
+            Try
 
             ' DEFAULT INITIALISE CONTROL VALUES
             If Not _cfg.IsInitialised Then
@@ -132,7 +133,9 @@ Public Class DataBinder
 
             ' =============================================================================================================
 
-            WFSV.IsSuppressEvents = False ' ALLOW EVENTS TO FIRE
+            Finally
+                WFSV.IsSuppressEvents = False ' ALLOW EVENTS TO FIRE
+            End Try
             ' Cleared so the next Refresh skips reloading until something changes.
             IsDirty = False
 
