@@ -239,7 +239,7 @@ Namespace StocktakeStockLocation_StockCage.Editor
 			End If
 			Dim result As Control = Screen.GetNextControl(currentControl, isForward)
 			If result IsNot Nothing AndAlso Not result.TabStop Then
-				Return GetNextControl(result, True, currentIndex, limit)
+				Return GetNextControl(result, isForward, currentIndex, limit)
 			Else
 				Return result
 			End If
