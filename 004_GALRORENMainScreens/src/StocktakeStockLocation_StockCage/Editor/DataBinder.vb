@@ -90,6 +90,7 @@ Namespace StocktakeStockLocation_StockCage.Editor
 					' A failed load throws ScreenDataException, which Refresh catches to abort and
 					' close the screen.
 					If Not SCREENDATA.StocktakeIDComboBox_CACHEITEM.Success Then
+					  WFSV.IsSuppressEvents = False
 					  Throw New Common.Structures.ScreenDataException(SCREENDATA.StocktakeIDComboBox_CACHEITEM, False, False)
 					End If
 					.StocktakeIDComboBox.Initialize(SCREENDATA.StocktakeIDComboBox_CACHEITEM.Data, GALROREN.Common.DAL.Silos.Stocktake_SimpleList.Fields.STOCKTAKEID, GALROREN.Common.DAL.Silos.Stocktake_SimpleList.Fields.STOCKTAKEFULLREF)
