@@ -224,7 +224,7 @@ Namespace StocktakeStockLocation_StockCageComplete.Editor
       ' Screen is typed Object, so this call is late-bound and resolved at run time.
       Dim nextControl As Control = CType(Me.Screen.GetNextControl(ctl:=currentControl, forward:=isForward), Control)
       If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-        Return GetNextControl(currentControl:=nextControl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+        Return GetNextControl(currentControl:=nextControl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
       End If
       Return nextControl
     End Function
