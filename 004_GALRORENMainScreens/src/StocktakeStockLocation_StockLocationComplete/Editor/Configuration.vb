@@ -272,7 +272,7 @@ Public Class Configuration
     ' A control without TabStop is passed over by recursing from it. Nothing, at the end of the
     ' tab order, is returned as is.
     If nextControl IsNot Nothing AndAlso Not nextControl.TabStop Then
-      Return GetNextControl(currentControl:=nextControl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+      Return GetNextControl(currentControl:=nextControl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
     Else
       Return nextControl
     End If
