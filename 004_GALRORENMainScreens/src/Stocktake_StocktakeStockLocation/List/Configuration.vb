@@ -339,7 +339,7 @@ Public Class Configuration
         If currentIndex > limit Then Return Nothing
         Dim nativeControl As Windows.Forms.Control = Me.Screen.GetNextControl(currentControl, isForward)
         If nativeControl IsNot Nothing AndAlso nativeControl.TabStop = False Then
-            Return GetNextControl(nativeControl, True, currentIndex, limit)
+            Return GetNextControl(nativeControl, isForward, currentIndex, limit)
         End If
 
         Return nativeControl
