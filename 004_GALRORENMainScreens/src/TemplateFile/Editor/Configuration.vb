@@ -194,7 +194,7 @@ Namespace TemplateFile.Editor
       If currentIndex > limit Then Return Nothing
       Dim nextControl As System.Windows.Forms.Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
       If Not nextControl Is Nothing AndAlso Not nextControl.TabStop Then
-        Return GetNextControl(nextControl, True, currentIndex, limit)
+        Return GetNextControl(nextControl, isForward, currentIndex, limit)
       End If
       Return nextControl
     End Function
