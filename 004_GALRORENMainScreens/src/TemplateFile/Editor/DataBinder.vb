@@ -72,7 +72,12 @@ Public Class DataBinder
                 .TemplateFileID = _cfg.SpawnParameters.TemplateFileID
             End If
 
-            LoadScreenData()
+            Try
+                LoadScreenData()
+            Catch
+                Settings.WFSV.IsSuppressEvents = False
+                Throw
+            End Try
 
             If _cfg.IsAbortAndClose Then
                 Settings.WFSV.IsSuppressEvents = False
