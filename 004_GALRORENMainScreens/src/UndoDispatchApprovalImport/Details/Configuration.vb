@@ -241,8 +241,6 @@ Namespace UndoDispatchApprovalImport.Details
                     MainForm.RefreshMenuItems()
                 End If
 
-                Me.Fields.Tabs.ResumeDrawing()
-
             Catch screenCacheException As ScreenDataException
                 Me.SetAbortAndClose(screenCacheException, screenCacheException.Message, screenCacheException.ParameterText, screenCacheException.UserErrorMessage)
 
@@ -250,6 +248,8 @@ Namespace UndoDispatchApprovalImport.Details
                 Me.SetAbortAndClose(exception)
 
             Finally
+                Me.Fields.Tabs.ResumeDrawing()
+
                 ' IsNotValidation keeps a validation close from also being reported as a critical
                 ' error.
                 If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
@@ -300,7 +300,7 @@ Namespace UndoDispatchApprovalImport.Details
 
             ' Controls without TabStop are stepped over by recursing from that control.
             If returnControl IsNot Nothing AndAlso Not returnControl.TabStop Then
-                Return GetNextControl(currentControl:=returnControl, isForward:=True, currentIndex:=currentIndex, limit:=limit)
+                Return GetNextControl(currentControl:=returnControl, isForward:=isForward, currentIndex:=currentIndex, limit:=limit)
             End If
 
             Return returnControl
