@@ -113,7 +113,13 @@ Namespace UndoRepatAssetActionImport.Details
                 '**
                 '* Load Screen Datasets Based on Control Values
                 '**
-                LoadScreenData()
+                Try
+                    LoadScreenData()
+                Catch
+                    ' Restore Events before the exception leaves this method
+                    WFSV.IsSuppressEvents = False
+                    Throw
+                End Try
 
                 ' Exit if a CRITICAL Error (we may have lost Connectivity)
                 If _cfg.IsAbortAndClose Then
@@ -234,7 +240,7 @@ Namespace UndoRepatAssetActionImport.Details
                                         ' from its first "*" onward, e.g. ID 42 with "Failed
                                         ' *Asset gone" gives "UndoRepatAssetActionImportID: 42",
                                         ' then "*Asset gone".
-                                        errorList.Add($"{Fields.UndoRepatAssetAction_ValidImportGrid_Columns.UndoRepatAssetActionImportID.ColumnName}: {DRGID}{vbCrLf}{If(errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
+                                        errorList.Add($"{Fields.UndoRepatAssetAction_ValidImportGrid_Columns.UndoRepatAssetActionImportID.ColumnName}: {DRGID}{vbCrLf}{If(errorText IsNot Nothing AndAlso errorText.IndexOf("*"c) >= 0, errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
 
                                     End If
 
@@ -384,7 +390,7 @@ Namespace UndoRepatAssetActionImport.Details
                                         errorText = row.Field(Of String)(Fields.UndoRepatAssetAction_InvalidImportGrid_Columns.COLUMN_ERRORTEXT.ColumnName)
                                         ' Lists the ID line followed by the error text from its
                                         ' first "*" onward.
-                                        errorList.Add($"{Fields.UndoRepatAssetAction_InvalidImportGrid_Columns.UndoRepatAssetActionImportID.ColumnName}: {DRGID}{vbCrLf}{If(errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
+                                        errorList.Add($"{Fields.UndoRepatAssetAction_InvalidImportGrid_Columns.UndoRepatAssetActionImportID.ColumnName}: {DRGID}{vbCrLf}{If(errorText IsNot Nothing AndAlso errorText.IndexOf("*"c) >= 0, errorText.Substring(errorText.IndexOf("*"c)) & vbCrLf, "")}")
 
                                     End If
 
