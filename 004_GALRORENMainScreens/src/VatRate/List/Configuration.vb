@@ -231,8 +231,6 @@ Public Class Configuration
                 RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
             End If
 
-            Me.Fields.Tabs.ResumeDrawing()
-
         Catch ex As GALROREN.Common.Structures.ScreenDataException
 
             Me.SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
@@ -241,6 +239,8 @@ Public Class Configuration
             Me.SetAbortAndClose(ex)
 
         Finally
+            Me.Fields.Tabs.ResumeDrawing()
+
             ' The dirty flag is cleared and permissions are applied again before the error screen,
             ' so a failed refresh leaves no pending edits.
             If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
