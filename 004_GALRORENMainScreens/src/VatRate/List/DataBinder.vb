@@ -142,6 +142,7 @@ Public Class DataBinder
 
         '' set flag to suppress control events that would cause a call to this procedure
         WFSV.IsSuppressEvents = True
+        Try
 
         ' The filter selection is cleared only on first display, so later refreshes keep the
         ' user's choice.
@@ -157,8 +158,10 @@ Public Class DataBinder
         '' update control
         IDs.VatTypeIDFilterComboBox.Initialize(FILTER_PANEL_DATA.VatTypeID_CACHEITEM.Data, Common.DAL.Silos.VATType.Fields.VATTYPEID, Common.DAL.Silos.VATType.Fields.VATTYPENAME)
 
+        Finally
         '' clear flag to suppress control events
         WFSV.IsSuppressEvents = False
+        End Try
 
         '' update filter button control permisisons
         If _cfg.DataBinder.Filters_IsValid Then
