@@ -186,6 +186,8 @@ Public Class CustomMethods
                 If .StockCageStockLocationNameTextBox.Value IsNot Nothing AndAlso .IsGasRegulator IsNot Nothing Then
                     Dim cacheItem = APSV.DataLayer.StockLocation_StockCageSearch.Get(.StockCageStockLocationNameTextBox.Value)
 
+                    If Not cacheItem.Success Then Return New Common.Structures.CustomMethodError(cacheItem)
+
                     If Not cacheItem.IsEmpty AndAlso Not cacheItem.IsSingleRow Then Return New Common.Structures.CustomMethodSingleRowDataError(cacheItem)
 
                     If Not cacheItem.IsEmpty Then
