@@ -843,4 +843,37 @@ Public Class OrdersScreenTests
     Ui.WaitUntil(Function() IsDBNull(Scalar(_db, "SELECT TitleID FROM dbo.Contact WHERE ContactID = @p0", contact)), "the contact saved with no title")
   End Sub
 
+  ''' <summary>Consignment Loads: Export to Excel, after filtering by scheduled delivery dates, lists only the loads the grid
+  ''' shows, not one delivered the day after.</summary>
+  <Fact>
+  Public Sub ConsignmentLoadsExportKeepsToTheScheduledDeliveryDates()
+    Dim dal = GALROREN.Common.Helpers.APSV.DataLayer
+    Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+    Dim day = Date.Today.AddDays(300 + New Random().Next(3000))
+    Dim inside = CInt(dal.SalesOrderLoad.Save(Nothing, "HE-" & tag, Nothing, 1, Nothing, Nothing, "KX21", Nothing, day).ReturnValue)
+    Dim after = CInt(dal.SalesOrderLoad.Save(Nothing, "HF-" & tag, Nothing, 1, Nothing, Nothing, "KX21", Nothing, day.AddDays(1)).ReturnValue)
+    Dim desktop = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/Desktop/bin/Debug/net48/path"))
+    Environment.SetEnvironmentVariable("PATH", desktop & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH")) ' the opener the export starts
+    Dim workbook = Path.Combine(Path.GetTempPath(), "Consignment Loads Report.xlsx")
+    File.Delete(workbook)
+    Dim list = Ui.OpenScreen(Of GALROREN.Main.Screens.SalesOrderLoad.List.Fields)(_form,
+                 Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.SalesOrderLoad.List.Configuration), New GALROREN.Main.Screens.SalesOrderLoad.List.SpawnParameters(), False))
+    Ui.OnUI(_form, Function()
+                     list.ScheduledDeliveryDateFromFilterDatePicker.Value = day
+                     list.ScheduledDeliveryDateToFilterDatePicker.Value = day
+                     list.FilterPanelFilterButton.ButtonControl.PerformClick()
+                     Return True
+                   End Function)
+    Ui.WaitUntil(Function() Ui.OnUI(Of Boolean)(_form, Function() list.Grid.Data IsNot Nothing AndAlso list.Grid.Data.Rows.Count > 0), "the loads of the day")
+    Ui.OnUI(_form, Function()
+                     list.ExportReportButton.ButtonControl.PerformClick()
+                     Return True
+                   End Function)
+    Using package As New ExcelPackage(New FileInfo(workbook))
+      Dim cells = package.Workbook.Worksheets(1).Cells.Select(Function(c) c.Text).ToList()
+      Assert.Contains(CStr(inside), cells)
+      Assert.DoesNotContain(CStr(after), cells)
+    End Using
+  End Sub
+
 End Class
