@@ -467,7 +467,7 @@ Public Class HiddenTabTests
 
 End Class
 
-''' <summary>Asset Destruction (Dispatch menu), Certificate of Destruction, Dispatch Approval, Add Dispatch Pallets to Dispatch Load and the Dispatch Orders list in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
+''' <summary>Asset Destruction (Dispatch menu), Certificate of Destruction, Dispatch Approval, Add Dispatch Pallets to Dispatch Load, Delivery Pallets and the Dispatch Orders list in the logged-in program window (LoggedInWindow of SecurityScreensTests).</summary>
 <Collection("database")>
 Public Class AssetDestructionScreenTests
   Implements IClassFixture(Of LoggedInWindow)
@@ -643,6 +643,37 @@ Public Class AssetDestructionScreenTests
     _form.BeginInvoke(New Action(Sub() load.DispatchButton.ButtonControl.PerformClick()))
     Answer("Yes", "No") ' "dispatch 2 Dispatch Pallet(s)?", then "mark this order as 'Complete'?"
     Assert.False(CBool(Scalar(_db, "SELECT IsComplete FROM dbo.DispatchOrder WHERE DispatchOrderID = @p0", dispatchOrderId)))
+  End Sub
+
+  ''' <summary>Delivery Pallets: Complete Pallet on the last pallet of an order with no missing or foreign assets asks whether
+  ''' to complete the order's check-in; No leaves the order open and shows nothing more.</summary>
+  <Fact>
+  Public Sub NoToCompletingTheOrdersCheckInShowsNoMissingAssetsMessage()
+    Dim order = NewOrder(_db, "Pallet done " & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Assert.True(GALROREN.Common.Helpers.APSV.DataLayer.SalesOrder_Delivery.Execute(order.SalesOrderID, 100, 7, 1).Success)
+    Dim fields = Ui.OpenScreen(Of GALROREN.Main.Screens.StockLocation_DeliveryPallet.List.Fields)(_form,
+                   Sub() RalnoRo.WinForms.Base.App.MainForm.OpenScreen(GetType(GALROREN.Main.Screens.StockLocation_DeliveryPallet.List.Configuration), New GALROREN.Main.Screens.StockLocation_DeliveryPallet.List.SpawnParameters, False))
+    Dim menu = Ui.OnUI(_form, Function()
+                                fields.SalesOrderID = order.SalesOrderID
+                                fields.SalesOrderIDFilterSelector.Value = CStr(order.SalesOrderID) ' as the order selector sets both
+                                fields.FilterPanelFilterButton.ButtonControl.PerformClick()
+                                Dim view = Ui.Descendants(fields.Grid).OfType(Of System.Windows.Forms.DataGridView)().First()
+                                GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New System.Windows.Forms.DataGridViewCellEventArgs(view.Columns("GridDropdownButton").Index, 0)})
+                                Return CType(GetType(RalnoRo.WinForms.Controls.Grids.Grid).GetField("_actionsMenu", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fields.Grid), Telerik.WinControls.UI.RadContextMenu)
+                              End Function)
+    Dim done = False
+    _form.BeginInvoke(New Action(Sub()
+                                   menu.Items("GRID_STOCKLOCATION_DELIVERYPALLETCHECKINBUTTON").PerformClick()
+                                   done = True
+                                 End Sub))
+    Answer("No") ' "Complete Check In for this Consignment Order?"
+    Dim shown = Function() Ui.OnUI(_form, Function() System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Any(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox")))
+    Ui.WaitUntil(Function() done OrElse shown(), "Complete Pallet to finish")
+    Dim told = Not done
+    Ui.CloseMessageBoxes(_form)
+    Ui.WaitUntil(Function() done, "Complete Pallet to finish")
+    Assert.False(told)
+    Assert.False(CBool(Scalar(_db, "SELECT IsCheckedIn FROM dbo.SalesOrder WHERE SalesOrderID = @p0", order.SalesOrderID)))
   End Sub
 
 End Class
