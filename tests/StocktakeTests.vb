@@ -266,6 +266,23 @@ Public Class StocktakeTests
     Assert.Same(screen, Ui.OnUI(_form, Function() CType(_form.ScreenDock.ActiveWindow, RalnoRo.WinForms.Layout.Screens.ScreenWindow).Configuration.Fields))
   End Sub
 
+  ''' <summary>Add Stocktake Assets: filtering on a cage already completed leaves Add Assets disabled.</summary>
+  <Fact>
+  Public Sub CompletedCageLeavesAddAssetsDisabled()
+    Dim open = CagedAsset("OPN-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+    Dim done = CagedAsset("CMP-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+    Dim stocktake = _dal.StockTake.Save(1, Nothing, 3, Nothing)
+    _dal.StocktakeStockLocation_StockCage.Save(stocktake.ReturnValue, Nothing, open)
+    Dim line = _dal.StocktakeStockLocation_StockCage.Save(stocktake.ReturnValue, Nothing, done)
+    Assert.True(_dal.StocktakeStockLocation_Complete.Execute(line.ReturnValue, 5).Success)
+    Dim screen = OpenScreen(Of StocktakeAsset.Details.Fields)(GetType(StocktakeAsset.Details.Configuration), New StocktakeAsset.Details.SpawnParameters With {.StocktakeID = stocktake.ReturnValue, .StocktakeStockLocationName = open})
+    Dim addEnabled = Function() Ui.OnUI(_form, Function() CType(screen.AddStocktakeAssetButton.ButtonControl, Control).Enabled)
+    Assert.True(addEnabled())
+    Type(screen.StocktakeStockLocationNameFilterTextBox, done)
+    Assert.Null(Press(screen.FilterPanelFilterButton))
+    Assert.False(addEnabled())
+  End Sub
+
   Private Function OpenScreen(Of TFields)(configuration As Type, spawn As RalnoRo.WinForms.Interfaces.ISpawnParameters) As TFields
     Return Ui.OpenScreen(Of TFields)(_form, Sub() App.MainForm.OpenScreen(configuration, spawn, False))
   End Function
