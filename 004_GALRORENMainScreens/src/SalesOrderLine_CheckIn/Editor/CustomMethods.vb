@@ -210,6 +210,7 @@ Public Class CustomMethods
                 .IsGasRegulator IsNot Nothing Then
 
                 Dim result = APSV.DataLayer.StockLocation_StockCageSearch.Get(CStr(.StockCageStockLocationNameTextBox.Value))
+                If Not result.Success Then Return New CustomMethodError(result)
                 ' More than one matching cage is an error. No match leaves the fields unchanged.
                 If Not result.IsEmpty AndAlso Not result.IsSingleRow Then
                     Return New CustomMethodSingleRowDataError(result)

@@ -255,6 +255,7 @@ Public Class CustomMethods
         If .StockCageStockLocationNameTextBox.Value IsNot Nothing AndAlso .IsGasRegulator IsNot Nothing Then
           ' Get the StockCage from DB
           Dim rowCage As DAL.Framework.CacheItem = DataLayer.StockLocation_StockCageSearch.Get(.StockCageStockLocationNameTextBox.Value)
+          If Not rowCage.Success Then Return New Structures.CustomMethodError(rowCage)
           ' An unknown cage name gives zero rows and leaves the fields unchanged. More than one
           ' row is treated as an error.
           If Not rowCage.IsEmpty AndAlso Not rowCage.IsSingleRow Then Return New Structures.CustomMethodSingleRowDataError(rowCage)

@@ -253,6 +253,7 @@ Namespace SalesOrderLine_DispatchOrderProcessing.Editor
           If .NewParentStockLocationNameTextBox.Value IsNot Nothing AndAlso .IsGasRegulator IsNot Nothing Then
 
             Dim ps_CageResult As Framework.CacheItem = APSV.DataLayer.StockLocation_StockCageSearch.Get(.NewParentStockLocationNameTextBox.Value)
+            If Not ps_CageResult.Success Then Return New Structures.CustomMethodError(ps_CageResult)
 
             ' Zero rows leaves the fields untouched. More than one row is a data error.
             If Not ps_CageResult.IsEmpty AndAlso Not ps_CageResult.IsSingleRow Then

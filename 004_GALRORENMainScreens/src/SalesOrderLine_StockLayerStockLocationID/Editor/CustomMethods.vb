@@ -63,6 +63,7 @@ PostInitialise_Exit:
 			If (f.IsGasRegulator Is Nothing OrElse f.IsGasRegulator = True) Then
 				If (f.StockCageStockLocationNameTextBox.Value IsNot Nothing AndAlso f.IsGasRegulator IsNot Nothing) Then
 					Dim existingStockLocation = GALROREN.Common.Helpers.APSV.DataLayer.StockLocation_StockCageSearch.Get(CStr(f.StockCageStockLocationNameTextBox.Value), Nothing)
+					If Not existingStockLocation.Success Then Return New Common.Structures.CustomMethodError(existingStockLocation)
 					' A name matching more than one cage is an error. No match leaves the layer as
 					' it is and still succeeds.
 					If (Not existingStockLocation.IsEmpty AndAlso Not existingStockLocation.IsSingleRow) Then

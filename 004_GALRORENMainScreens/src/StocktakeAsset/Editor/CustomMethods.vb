@@ -457,6 +457,7 @@ FillData:
    With _cfg.Fields
     If .IsGasRegulator = True AndAlso .ReSortParentStockLocationNameTextBox.Value IsNot Nothing Then
      Dim _res_stockLocation_StockCageSearch As GALROREN.Common.DAL.Framework.CacheItem = Helpers.APSV.DataLayer.StockLocation_StockCageSearch.Get(.ReSortParentStockLocationNameTextBox.Value, Nothing)
+     If _res_stockLocation_StockCageSearch.Success = False Then Return New Common.Structures.CustomMethodError(_res_stockLocation_StockCageSearch)
      If _res_stockLocation_StockCageSearch.IsEmpty = False AndAlso _res_stockLocation_StockCageSearch.IsSingleRow = False Then
       Return New Common.Structures.CustomMethodSingleRowDataError(_res_stockLocation_StockCageSearch)
      ElseIf _res_stockLocation_StockCageSearch.IsEmpty = False Then
