@@ -536,8 +536,7 @@ FillData:
         .LayerCountTextBox.Value = _res_suggested.Data.Rows(0).Field(Of Integer?)(GALROREN.Common.DAL.Silos.StockLocation_SuggestedStockCageByAssetID.Fields.LAYERCOUNT)
        End If
       Else
-       ' SuggestedStockLocationID is left unchanged here. Only the displayed names and the layer
-       ' count are reset.
+       .SuggestedStockLocationID = Nothing
        .SuggestedStockLocationNameTextBox.Value = Nothing
        .SuggestedParentStockLocationFullNameTextBox.Value = Nothing
        .ReSortParentStockLocationNameTextBox.Value = Nothing
