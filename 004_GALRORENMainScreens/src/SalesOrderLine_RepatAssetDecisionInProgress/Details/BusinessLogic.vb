@@ -1764,6 +1764,7 @@ Namespace SalesOrderLine_RepatAssetDecisionInProgress.Details
         If Not .ClientID.HasValue Then
 
           _cfg.DataBinder.IsDirty = False
+          .Grid.IsDirty = False
           Main_RefreshControlPermissions(UserInteractionType.Cancel)
           MainForm.CloseScreen(_cfg)
 
