@@ -277,10 +277,7 @@ Public Class Configuration
           End If
           ' An abort raised while loading the grids ends the refresh here, and Finally still
           ' reports it.
-          If IsAbortAndClose Then
-            Fields.Tabs.ResumeDrawing()
-            Return
-          End If
+          If IsAbortAndClose Then Return
       End Select
 
       ' Change the sub title label in the header - Optional
@@ -300,13 +297,12 @@ Public Class Configuration
       ' Menu counts are refreshed only when APSV.IsRefreshMenuCount is set.
       If APSV.IsRefreshMenuCount Then MainForm.RefreshMenuItems()
 
-      Fields.Tabs.ResumeDrawing()
-
     Catch ex As GALROREN.Common.Structures.ScreenDataException
       SetAbortAndClose(ex, ex.Message, ex.ParameterText, ex.UserErrorMessage)
     Catch ex As Exception
       SetAbortAndClose(ex)
     Finally
+      Fields.Tabs.ResumeDrawing()
       ' On a non-validation abort, the dirty flag is cleared and the Main tab permissions are
       ' reapplied before the screen is reported as failed.
       If IsAbortAndClose AndAlso IsNotValidation Then
