@@ -69,8 +69,8 @@ Public Class DataBinder
     Public Sub RefreshControls()
         With _cfg.Fields
             ' Events are suppressed while every field is assigned, so change handlers do not react
-            ' to loaded values as if the user had typed them. Every return path has to set this
-            ' back to False; the abort exit and the end of the method both do.
+            ' to loaded values as if the user had typed them. The Finally below sets this back to
+            ' False on every return path.
             WFSV.IsSuppressEvents = True
             Try
             ' The full reset runs only on the first refresh. Later refreshes keep the current
@@ -134,10 +134,8 @@ Public Class DataBinder
             ' SCREENDATA.CacheItem. It throws ScreenDataException when the fetch fails or does not
             ' return exactly one row.
             LoadScreenData()
-            ' On abort the method leaves before touching any control, and must turn event
-            ' suppression back off itself.
+            ' On abort the method leaves before touching any control.
             If _cfg.IsAbortAndClose Then
-                WFSV.IsSuppressEvents = False
                 Exit Sub
             End If
 
@@ -429,7 +427,6 @@ Public Class DataBinder
             If Not .SalesOrderLineID.HasValue AndAlso .SalesOrderLineID.HasValue Then
                 .WorkFlowTypeNameTextBox.Value = APSV.DataLayer.SalesOrderLine_StockLayerStockLocationEditor.Get(.SalesOrderLineID, Nothing).GetSingleValue(Of System.String)(Silos.SalesOrderLine_StockLayerStockLocationEditor.Fields.WORKFLOWTYPENAME, True)
             End If
-            WFSV.IsSuppressEvents = False
             ' Assignments made during the refresh are not user edits. Clearing IsDirty here stops
             ' a freshly loaded screen from reporting unsaved changes.
             Me.IsDirty = False

@@ -56,10 +56,8 @@ Namespace ServiceContract.Editor
 
         LoadScreenData()
 
-        ' Events are switched back on before leaving early, so suppression does not outlast the
-        ' aborted load.
+        ' The Finally below switches events back on when leaving early too.
         If _cfg.IsAbortAndClose Then
-          Settings.IsSuppressEvents = False
           Exit Sub
         End If
 #Region "ServiceContract"
@@ -183,7 +181,6 @@ Namespace ServiceContract.Editor
 #End Region
 
         ' Values loaded from data are not user edits, so the dirty flag is cleared.
-        Settings.IsSuppressEvents = False
         IsDirty = False
 
         Finally

@@ -73,10 +73,8 @@ Namespace ServiceItemFailureCategory.Editor
 
 				LoadScreenData()
 
+				' The Finally below restores events on an early exit too.
 				If _cfg.IsAbortAndClose Then
-					' An early exit must restore events too, or the screen stays silent after it
-					' closes.
-					WFSV.IsSuppressEvents = False
 					Exit Sub
 				End If
 

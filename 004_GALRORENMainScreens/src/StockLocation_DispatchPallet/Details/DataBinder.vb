@@ -88,10 +88,8 @@ Namespace StockLocation_DispatchPallet.Details
         ' below covers only a flag that was already set.
         LoadScreenData()
 
+        ' The Finally block at the end of this method re-enables events on the early exit too.
         If _cfg.IsAbortAndClose Then
-          ' Events are re-enabled before the early exit. The Finally block at the end of this
-          ' method also resets them.
-          WFSV.IsSuppressEvents = False
           Exit Sub
         End If
 

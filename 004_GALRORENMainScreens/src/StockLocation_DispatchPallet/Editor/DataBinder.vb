@@ -55,10 +55,8 @@ Namespace StockLocation_DispatchPallet.Editor
 
 				LoadScreenData()
 
+				' The Finally below re-enables events on the early exit too.
 				If _cfg.IsAbortAndClose Then
-					' Re-enable events before the early exit, or the screen stops reacting to
-					' input.
-					WFSV.IsSuppressEvents = False
 					Exit Sub
 				End If
 

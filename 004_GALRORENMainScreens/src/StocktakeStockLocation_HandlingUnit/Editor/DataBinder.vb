@@ -28,7 +28,7 @@ Public Class DataBinder
         With _cfg.Fields
 
             ' Events stay suppressed for the whole load, so setting the combo value does not run
-            ' its SelectedValueChanged handler; every return path must turn them back on.
+            ' its SelectedValueChanged handler; the Finally turns them back on on every return path.
             WFSV.IsSuppressEvents = True ' PREVENT EVENTS FROM FIRING
             Try
 
@@ -53,7 +53,6 @@ Public Class DataBinder
 
             ' IS DATA TO LOAD?
             If _cfg.IsAbortAndClose Then
-                WFSV.IsSuppressEvents = False
                 Return
             End If
 
