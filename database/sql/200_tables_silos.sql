@@ -1,5 +1,5 @@
--- Tables for the entities the screens and jobs read and write through their Silos (issue 8, beyond the
--- start): one table per entity, named as the entity of its procedures (usp_GetSalesOrderLine_List ->
+-- Tables for the entities the screens and jobs read and write through their Silos (beyond the start-up
+-- path): one table per entity, named as the entity of its procedures (usp_GetSalesOrderLine_List ->
 -- SalesOrderLine). Columns are the union of what that entity's Silos read (Fields) and write (Save/Process
 -- parameters); names, derived from a joined table's name (ConsignmentClientName from ConsignmentClientID),
 -- are not stored but joined by the functions (210_functions_silos.sql). Types follow the parameters'

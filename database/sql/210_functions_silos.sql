@@ -1,5 +1,5 @@
--- One function per stored procedure the screens and jobs call through their Silos (issue 8, beyond the
--- start), under the procedure's own name, in its plainest working form, written from what the Silo sends
+-- One function per stored procedure the screens and jobs call through their Silos (beyond the start-up
+-- path), under the procedure's own name, in its plainest working form, written from what the Silo sends
 -- (parameters, named as sent, all DEFAULT NULL) and reads (its Fields, in that order):
 --   Get     the entity's rows, filtered by each parameter that names one of its columns (NULL = no filter;
 --           a Bit parameter filters only when true; <Column>From/<Column>To give a date range); names

@@ -1,4 +1,4 @@
--- Stock locations (issue 18): stock cages and their layers, handling units, delivery pallets and where they
+-- Stock locations: stock cages and their layers, handling units, delivery pallets and where they
 -- stand, written by hand (Silos/StockLocation_*). A stock location is named by its type and number: a
 -- cage "C12", its layers "1".."n" (shown "C12 - L3"), a handling unit "H5", a delivery pallet "D7", a
 -- dispatch pallet "P9", a warehouse place by its own text (StockLocationNoText). Assets stand in a cage's

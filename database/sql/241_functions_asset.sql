@@ -1,4 +1,4 @@
--- Assets (issue 18): where a checked-in asset stands, its order's totals, its processing steps, its type and
+-- Assets: where a checked-in asset stands, its order's totals, its processing steps, its type and
 -- storage, written by hand. Check-in (220) records the cage and layer names on the order line; the line's
 -- CalcTotals puts the asset there (Asset/SalesOrderLine StockCage/StockLayerStockLocationID, a Movement row
 -- when it moves) and recounts the cage. 210_functions_silos.sql leaves these procedures to this file.

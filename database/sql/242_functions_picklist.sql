@@ -1,4 +1,4 @@
--- Transfer lists (issue 18, Silos/PickList_*, PickListItem_*): stock items (cages, handling units, pallets)
+-- Transfer lists (Silos/PickList_*, PickListItem_*): stock items (cages, handling units, pallets)
 -- listed to go from one warehouse to another. Open: items are added; Confirm: the list and its items are
 -- Outbound; at the other end each item is Received (or comes Unexpected, or is marked Missing/Aborted), and
 -- the list is Inbound once one has come; Complete: the received items stand at the list's destination and

@@ -1,4 +1,4 @@
--- Stocktakes (issue 18, Silos/StockTake, Stocktake_*, StocktakeStockLocation_*, StocktakeAsset, StocktakeItem):
+-- Stocktakes (Silos/StockTake, Stocktake_*, StocktakeStockLocation_*, StocktakeAsset, StocktakeItem):
 -- a stocktake is opened for a warehouse; stock cages are put on it (their assets in stock are Pending); each
 -- asset scanned in a cage is Expected (it stood there) or Unexpected; completing a cage makes the assets
 -- still pending Missing; the stocktake completes when all its cages are complete. Stocktake status 1 Open,

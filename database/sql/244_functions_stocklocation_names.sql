@@ -1,4 +1,4 @@
--- Lists of the asset area (issue 18) that name stock locations: the generated forms (210) read those names
+-- Lists of the asset area that name stock locations: the generated forms (210) read those names
 -- from dbo.location by a stock location's ID; here they read the stock location's own name (240's
 -- dbo.stocklocation_fullname: a layer as "C12 - L3"). Otherwise as generated.
 

@@ -1,4 +1,4 @@
--- Stocktake asset audit import (issue 18, screens ExcelImport_StocktakeAssetAudit.Editor and
+-- Stocktake asset audit import (screens ExcelImport_StocktakeAssetAudit.Editor and
 -- StocktakeAssetAudit.Details): the sheet's serial numbers are bulk-copied into StocktakeAssetAuditImport
 -- (its DataTable's columns, in their case), validated (a known asset, once in the sheet), and the valid
 -- ones committed as the stocktake's asset audit: each becomes a StocktakeAssetAudit row, and the

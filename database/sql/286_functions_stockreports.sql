@@ -1,5 +1,5 @@
 -- Uncaged assets, asset storage and warehouse stock locations (screens
--- Asset_MissingStockLocationID.List, AssetStorage_Report.Details, StockLocation_Summary.Details), written by hand, with the seed rows of issue 17. A consignment order
+-- Asset_MissingStockLocationID.List, AssetStorage_Report.Details, StockLocation_Summary.Details), written by hand, with the seed rows they need. A consignment order
 -- line is in stock from its check-in until it is dispatched or destroyed; it stands in the stock cage its line
 -- or asset names (by id, else by the cage name given at check-in or move); a cage stands in a handling unit
 -- or a warehouse stock location (ParentStockLocationID). 210_functions_silos.sql leaves these procedures to

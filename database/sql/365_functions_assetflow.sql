@@ -1,4 +1,4 @@
--- The asset flow (issue 18), written by hand: a service contract's save sets what its service type makes it
+-- The asset flow, written by hand: a service contract's save sets what its service type makes it
 -- (Service Contract Details shows its Service Steps tab for a Triage Refurbishment contract; check-in, processing
 -- and Add Stock Cage's contract list read the same flags, its client and its names). 210_functions_silos.sql leaves these procedures to this file.
 

@@ -1,4 +1,4 @@
--- Transfer List Details' Item Movements tab (issue 18, Silos/StockLocationMovement_PickListList): the moves
+-- Transfer List Details' Item Movements tab (Silos/StockLocationMovement_PickListList): the moves
 -- that list made, with the stock locations' own names. 210_functions_silos.sql leaves it to this file.
 
 CREATE TYPE dbo.usp_getstocklocationmovement_picklistlist_row AS (addedtext text, fromlocationname text,

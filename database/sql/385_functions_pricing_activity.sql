@@ -1,4 +1,4 @@
--- Invoicing lists written by hand (issue 20): Invoiceable Activity's summary (Silos/ClientInvoiceLine_Summary), Pending
+-- Invoicing lists written by hand: Invoiceable Activity's summary (Silos/ClientInvoiceLine_Summary), Pending
 -- Invoice Lines (Silos/ClientInvoiceSummaryLine_PendingList), Price Reviews and Price Review History
 -- (Silos/ClientPriceReview_FullList, _List) and the statement status drop-down (Silos/ClientInvoiceStatus, its rows
 -- seeded here from 002 Enums ClientInvoiceStatus). 210_functions_silos.sql leaves these procedures to this file.

@@ -1,4 +1,4 @@
--- Assets (issue 29), written by hand: pre-check-in items (their packet's client, tracking code and return
+-- Assets, written by hand: pre-check-in items (their packet's client, tracking code and return
 -- reason, Pending until the serial is checked in, then Checked In with the line's return reason and work flag),
 -- the Pre Check In Summary and its full list and export, and an order line's audit trail (Asset Details).
 -- 210_functions_silos.sql leaves these procedures to this file. A processed step records who processed it (241).

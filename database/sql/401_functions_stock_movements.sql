@@ -1,4 +1,4 @@
--- Stock Item Movements' CSV export and the stocktake's temporary stock cage (issue 29), written by hand:
+-- Stock Item Movements' CSV export and the stocktake's temporary stock cage, written by hand:
 -- stock items and places are named from dbo.stocklocation (240's dbo.stocklocation_fullname), never from
 -- dbo.location by a stock location's ID. 210_functions_silos.sql leaves these procedures to this file.
 

@@ -1,4 +1,4 @@
--- Orders, foreign assets and repatriation (issue 30), written by hand: the order summary e-mails' recipients,
+-- Orders, foreign assets and repatriation, written by hand: the order summary e-mails' recipients,
 -- the foreign and repat decision screens' lists. 210_functions_silos.sql leaves these procedures to this file.
 
 -- Silos/SalesOrder_ConsignmentRecipientList / _OriginatorRecipientList: the active Consignment Summary Report

@@ -1,4 +1,4 @@
--- Destruction certificates and dispatch approval, written by hand (issue 31): the assets a certificate of
+-- Destruction certificates and dispatch approval, written by hand: the assets a certificate of
 -- destruction names, its files saved by job 195 (DestructionCertificateFileGenerate), and the Undo Dispatch
 -- Approval list. 210_functions_silos.sql leaves these procedures to this file.
 

@@ -1,4 +1,4 @@
--- Invoicing and Data Admin by hand (issue 32): Debit & Credit Line Types in their sort order with who last changed
+-- Invoicing and Data Admin by hand: Debit & Credit Line Types in their sort order with who last changed
 -- them, and the seed model the Gas Regulator check-in gives. 210_functions_silos.sql leaves these procedures to this file.
 
 -- The fixed model of the Gas Regulator check-in (Enums.AssetModel.DomesticRegulator, chosen with

@@ -1,4 +1,4 @@
--- Lists whose columns read what the generated forms (210) left empty (issues 40, 42).
+-- Lists whose columns read what the generated forms (210) left empty.
 -- 210_functions_silos.sql leaves these procedures to this file.
 
 -- Silos/Asset_Export (Assets' CSV): as the Assets list (244), the warehouse place and handling unit its cage stands in, its

@@ -1,4 +1,4 @@
--- Conveyor Settings' stock cage drop-downs and Update Service Contracts' lines, written by hand (issue 41);
+-- Conveyor Settings' stock cage drop-downs and Update Service Contracts' lines, written by hand;
 -- 210_functions_silos.sql leaves these procedures to this file.
 
 -- The stock cages of a conveyor mode's output rows (Refresh Lane Parameters), each with its place on an open

@@ -1,4 +1,4 @@
--- Model group items, written by hand (issue 41); 210_functions_silos.sql leaves this procedure to this file.
+-- Model group items, written by hand; 210_functions_silos.sql leaves this procedure to this file.
 
 -- A model group's items (Client Details' Model Group Item Foreign/Repat Asset tabs, Service Contract Details' Model Group
 -- Items): an item takes its group's client, asset type, service contract and kind (foreign, service contract's when the

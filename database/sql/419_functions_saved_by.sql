@@ -1,4 +1,4 @@
--- Saves that record who saved a row and when, as the lists read it (issue 40): Template Files' Added By and Last
+-- Saves that record who saved a row and when, as the lists read it: Template Files' Added By and Last
 -- Updated By, Client Price Updates' and a client's Invoice Groups' Last Updated. 210_functions_silos.sql leaves these procedures to this file.
 
 -- Silos/TemplateFile

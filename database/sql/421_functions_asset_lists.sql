@@ -1,4 +1,4 @@
--- Asset lists and lookups by hand (issues 48, 49): the asset status drop-downs keep the statuses their flags name; an
+-- Asset lists and lookups by hand: the asset status drop-downs keep the statuses their flags name; an
 -- asset's and an order line's names, flags and requirements come from the rows that hold them (its asset, asset type,
 -- service contract, places); Asset Details' storage, processing steps and years of manufacture. 210_functions_silos.sql
 -- leaves these procedures to this file.

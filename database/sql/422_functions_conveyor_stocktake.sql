@@ -1,4 +1,4 @@
--- Conveyor and stocktake lists and lookups (issues 48 and 49), written by hand: each applies every parameter its
+-- Conveyor and stocktake lists and lookups, written by hand: each applies every parameter its
 -- callers send, and works out from the rows that hold them the names, counts, texts and flags the screens read
 -- (the generated forms returned stored columns nothing writes). Traffic lights without a rule stay as stored.
 -- 210_functions_silos.sql leaves these procedures to this file.

@@ -1,5 +1,5 @@
 -- Movements of assets (dbo.movement) and of stock items (dbo.stocklocationmovement), the stock location and
--- movement type lookups, a transfer list's items and a transfer order's lines (issues 48, 49), written by
+-- movement type lookups, a transfer list's items and a transfer order's lines, written by
 -- hand: each list keeps to its parameters, and the names, refs and ids it shows are read from the rows that
 -- hold them (the asset, its order line, the stocktake that counted it). 210_functions_silos.sql leaves these
 -- procedures to this file.

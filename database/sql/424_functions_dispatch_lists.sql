@@ -1,4 +1,4 @@
--- Dispatch and destruction lists, written by hand (issues 47, 48 and 49): each applies every parameter its screens
+-- Dispatch and destruction lists, written by hand: each applies every parameter its screens
 -- send and works out from the rows that hold them the counts, flags, names and who/when texts its screens read. An
 -- order's assets are its salesorderline rows (dispatch approved status 1 approved, 2 on a pallet, 3 on a load, 4
 -- dispatched); an order is on a load through dispatchloadorder; an order is open while neither complete nor

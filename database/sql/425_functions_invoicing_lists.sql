@@ -1,4 +1,4 @@
--- Invoicing lists and lookups written by hand (issues 47-49): each applies its parameters as its callers mean them and
+-- Invoicing lists and lookups written by hand: each applies its parameters as its callers mean them and
 -- works out from the rows that hold them the columns the screens, the statement document and the jobs read.
 -- 210_functions_silos.sql (and 415 for usp_GetClientPriceItem) leave these procedures to this file.
 

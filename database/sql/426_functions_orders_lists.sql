@@ -1,4 +1,4 @@
--- Orders, order lines, loads, repat and foreign lists and the Consignment Summary report's lists (issues 48, 49),
+-- Orders, order lines, loads, repat and foreign lists and the Consignment Summary report's lists,
 -- written by hand: each applies the parameters its Silo sends the way its callers mean them, and works out the
 -- names, counts and flags its callers read from the rows that hold them. 210_functions_silos.sql leaves these
 -- procedures to this file.

@@ -1,4 +1,4 @@
--- Service contracts, their service steps and model groups, and the data-admin lookups, written by hand (issues 47-49):
+-- Service contracts, their service steps and model groups, and the data-admin lookups, written by hand:
 -- each applies every parameter its Silo sends and works out the columns the screens read that no save writes.
 -- 210_functions_silos.sql leaves these procedures to this file.
 

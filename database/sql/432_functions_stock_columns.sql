@@ -1,4 +1,4 @@
--- Stock locations, stocktakes and the conveyor (issue 55): saves that write what their lists read.
+-- Stock locations, stocktakes and the conveyor: saves that write what their lists read.
 -- 210_functions_silos.sql leaves these procedures to this file.
 
 -- Silos/ConveyorLaneOwnerClient: an owner's lane records who added it and when (Conveyor Settings' Owner Lanes, Added).

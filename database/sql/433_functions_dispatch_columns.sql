@@ -1,4 +1,4 @@
--- Dispatch columns and refusals written by hand (issues 53, 55): the Dispatch Loads status filter's composite value
+-- Dispatch columns and refusals written by hand: the Dispatch Loads status filter's composite value
 -- and the check that picking names a dispatch pallet (and layer) that exists (256).
 
 -- The load status filter's composite value (Enums.DispatchLoadStatus.AllOpen), which Dispatch Loads preselects at -1

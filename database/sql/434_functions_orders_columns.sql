@@ -1,4 +1,4 @@
--- Consignment orders' own columns (issues 54, 55), written by hand: Add Consignment and Order Details save an order
+-- Consignment orders' own columns, written by hand: Add Consignment and Order Details save an order
 -- with when it was ordered and who added it and last updated it (dbo.SavedByText(), 100), as Consignment Order Details
 -- and the Consignment Orders list show them. 210_functions_silos.sql leaves these procedures to this file.
 

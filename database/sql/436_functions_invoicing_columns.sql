@@ -1,4 +1,4 @@
--- Invoicing lists' columns that no save writes, worked out from the rows that hold them (issue 55), written by hand.
+-- Invoicing lists' columns that no save writes, worked out from the rows that hold them, written by hand.
 -- 210_functions_silos.sql leaves these procedures to this file.
 
 -- Silos/ClientInvoiceLine_TonneDestroyed (the invoice file job's Tonnage Destroyed CSV): each line with its destruction

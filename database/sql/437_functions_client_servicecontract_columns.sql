@@ -1,4 +1,4 @@
--- Written by hand (issue 55): a list column worked out from the rows that hold it. 210_functions_silos.sql leaves this
+-- Written by hand: a list column worked out from the rows that hold it. 210_functions_silos.sql leaves this
 -- procedure to this file (its row type stays there).
 
 -- Silos/ServiceType_All (Asset Status filter's service types): a service type's full name is its name, as a service
