@@ -1,4 +1,4 @@
-' One asset through the asset area (issue 18), through the Silos its screens call on AppDBService: check-in
+' One asset through the asset area, through the Silos its screens call on AppDBService: check-in
 ' into a cage layer, processing, completing the layer, moving the cage, a transfer list and a stocktake.
 Imports GALROREN.Common.DAL
 Imports GALROREN.Common.DAL.Constants.Enums
@@ -232,7 +232,7 @@ Public Class AssetFlowTests
   End Sub
 
   ' What check-in and processing leave on the asset for Asset Details, Asset Query, Asset Overview and the photo and
-  ' pre-check-in lists (issue 29).
+  ' pre-check-in lists.
 
   <Fact>
   Public Sub CheckInRefusesAStockCageThatDoesNotExist()

@@ -1,4 +1,4 @@
-' Dispatch orders (issue 19) through the Silos their screens call, as the screens call them, against the program's
+' Dispatch orders through the Silos their screens call, as the screens call them, against the program's
 ' own database (DatabaseFixture): the dispatch order import and the undo-dispatch-approval import, the pick dialog
 ' onto a dispatch pallet, the pallet put on a dispatch load and the load dispatched. The helpers are OrdersTests'.
 Imports System.IO
@@ -143,7 +143,7 @@ Public Class DispatchTests
   End Sub
 
   ''' <summary>
-  ''' Dispatch Approval refuses more assets than an asset line's Remaining (issue 47.3): each line counts the order's assets
+  ''' Dispatch Approval refuses more assets than an asset line's Remaining: each line counts the order's assets
   ''' of its type against its Max Assets, the order sums its lines' Max Assets (no line hides Dispatch Approval), the
   ''' line records who saved it, and the stocktake editor's IsUpdated counts the order's totals again.
   ''' </summary>

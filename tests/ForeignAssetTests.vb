@@ -1,4 +1,4 @@
-' Foreign assets and quarantine (issue 16) through the Silos their screens call, against the program's own
+' Foreign assets and quarantine through the Silos their screens call, against the program's own
 ' database (DatabaseFixture): the action file import as ExcelImport_ForeignAssetAction.Editor and
 ' ForeignAssetActionImport.Details run it, shown on Foreign Assets (Pending); a quarantine transfer order.
 Imports System.IO

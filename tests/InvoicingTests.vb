@@ -1,4 +1,4 @@
-' Invoicing (issue 20) through the Silos its screens call (ClientPrice.Details, ClientInvoice_SalesOrder.Editor,
+' Invoicing through the Silos its screens call (ClientPrice.Details, ClientInvoice_SalesOrder.Editor,
 ' ClientInvoiceDebitLine/CreditLine editors, ClientInvoice_StatementApproved.Editor), against the program's own
 ' database (DatabaseFixture).
 Imports GALROREN.Common.DAL

@@ -1,4 +1,4 @@
-' Consignment orders, destruction and dispatch (issue 19) through the Silos their screens call, against the
+' Consignment orders, destruction and dispatch through the Silos their screens call, against the
 ' program's own database (DatabaseFixture): the consignment line import as ExcelImport_SalesOrderLine and
 ' SalesOrderLineImport.Details run it, destruction approval to the signed certificate, and a dispatch order
 ' from its assets to the dispatched load.

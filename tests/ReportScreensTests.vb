@@ -1,4 +1,4 @@
-' The Reporting screens of issue 20 (Client Summary Report, Client Processing Report, Asset Codes & Failures, Check
+' The Reporting screens (Client Summary Report, Client Processing Report, Asset Codes & Failures, Check
 ' In Differences, Client Portal Reports, Operative Activity's drop-down) through the Silos and the CSV exports their
 ' screens call, over assets checked in and processed by the check-in and processing steps' procedures.
 Imports System.IO

@@ -1,4 +1,4 @@
-' Service contracts, their service steps and model groups, and the data-admin lookups (issues 47-49) through the Silos
+' Service contracts, their service steps and model groups, and the data-admin lookups through the Silos
 ' their screens call (ServiceContract.Details, ServiceItem_Copy.Editor, ServiceItem.Editor, ServiceContractAssignment,
 ' SalesOrderLine.Editor, Client.Details, the asset lists' filters, Data Admin), against the program's own database.
 Imports System.Windows.Forms

@@ -1,5 +1,5 @@
 ' Uncaged assets and their move dialog, the warehouse stock location summary, the asset storage report (its typed dates,
-' its CSV) and pre-check-in packets (issue 17) through the screens and the Silos they call, against the database.
+' its CSV) and pre-check-in packets through the screens and the Silos they call, against the database.
 Imports GALROREN.Common.DAL
 Imports Xunit
 
@@ -137,7 +137,7 @@ Public Class StockScreensTests
   End Sub
 
   ''' <summary>
-  ''' Lists show what their rows hold (issue 40): an asset checked in to a cage of a place has the place as its Stock
+  ''' Lists show what their rows hold: an asset checked in to a cage of a place has the place as its Stock
   ''' Location in Assets and its CSV (with its contract's service type), its layer on Needs More Work and who moved it on
   ''' its movements; a failure category its description, a template its file's name and who added and saved it, a nominal code who saved it, new
   ''' service steps their Step No, a place stocktake's items that place as expected, a conveyor check-in its status and arrival.
@@ -261,7 +261,7 @@ Public Class StockScreensTests
   End Sub
 
   ''' <summary>
-  ''' Asset movements keep to their filters (issues 48, 49): a cage's Asset Movements tab lists what moved into and out of that
+  ''' Asset movements keep to their filters: a cage's Asset Movements tab lists what moved into and out of that
   ''' cage; Stocktake Details lists the move a re-sort made for the stocktake (of the place chosen) with the asset's stocktake
   ''' status, and both name the stocktake (which counts it); Asset Movements' CSV and grid keep to their stock location, date, owner,
   ''' warehouse and added-by filters.
@@ -313,7 +313,7 @@ Public Class StockScreensTests
   End Sub
 
   ''' <summary>
-  ''' Stock item movements keep to their item, handling unit and stocktake (issues 48, 49): Handling Unit Details lists the cages
+  ''' Stock item movements keep to their item, handling unit and stocktake: Handling Unit Details lists the cages
   ''' moved into or out of that unit (one cage when chosen), a cage's Stock Item Movements its own moves with their names, and
   ''' Stocktake Details the move of an item scanned on the stocktake, with its stocktake status (and counts it); the cage's move names the stocktake.
   ''' A handling unit moved keeps its own ID (its Details load) and counts its movements; its cage filter offers the cages moved.
@@ -353,7 +353,7 @@ Public Class StockScreensTests
   End Sub
 
   ''' <summary>
-  ''' Lookups and filters keep the rows they name (issues 48, 49): the movement types of assets and of stock items, the statuses of
+  ''' Lookups and filters keep the rows they name: the movement types of assets and of stock items, the statuses of
   ''' delivery pallets and cages and the lists filtered on them, a transfer list's Missing items (flagged Missing), the open cages Add Stock Cage
   ''' counts, the cage suggested for an asset and its place, the assets picked onto a dispatch pallet, and a transfer order's lines
   ''' with their current status, order, layer and the contract they go to.

@@ -1,4 +1,4 @@
-' Transfer lists and stocktakes (issue 18) driven through their own screens in the logged-in program window
+' Transfer lists and stocktakes driven through their own screens in the logged-in program window
 ' (LoggedInWindow of SecurityScreensTests): the screens' buttons open their editors, the editors' fields take
 ' the names a scanner would type, and a refused step shows the procedure's message in the program's box.
 Imports System.Windows.Forms
@@ -121,7 +121,7 @@ Public Class StocktakeTests
     Next
   End Sub
 
-  ''' <summary>Add to Re-Sort Stocktake (issue 88): a handling unit's cage comes with its assets Pending, so one scanned there is
+  ''' <summary>Add to Re-Sort Stocktake: a handling unit's cage comes with its assets Pending, so one scanned there is
   ''' Expected and one left unscanned is Missing when the cage is completed.</summary>
   <Fact>
   Public Sub HandlingUnitsCageComesWithItsAssetsPending()
@@ -253,7 +253,7 @@ Public Class StocktakeTests
     Assert.False(String.IsNullOrEmpty(_dal.StocktakeStockLocation_StockLocationList.Get(stocktake).Data.Rows(0).Field(Of String)(Silos.StocktakeStockLocation_StockLocationList.Fields.COMPLETEDBYUSERINITIALS)))
   End Sub
 
-  ''' <summary>Stock Cages after Clear (issue 69): Filter on a location lists its cage, and the screen stays open.</summary>
+  ''' <summary>Stock Cages after Clear: Filter on a location lists its cage, and the screen stays open.</summary>
   <Fact>
   Public Sub StockCagesAfterClearListsTheLocationsCages()
     Dim cage = CagedAsset("SCC-" & Guid.NewGuid().ToString("N").Substring(0, 8))
