@@ -110,7 +110,7 @@ Namespace Silos.AssetModel
                     ''##### Proposed ProcParams match an existing in the current cache List then get the associated     ##### 
                     ''##### Master dataset.  If an applicable Master dataset cannot be found then we Goto another proc   #####
                     ''##### to retrieve the complete master dataset for the entity which will then be cached in memory   #####
-                    ''##### Ticket 2016 20 01 29 11 53 38 - In some cases like the SBD, the Document Search is now      #####
+                    ''##### In some cases like the SBD, the Document Search is now                                      #####
                     ''##### cached so if you search the grid for an account ('FA') that has 10 documents it will cache  #####
                     ''##### those documents.  If you then search for Another account ('RD') with 25 documents then a    #####
                     ''##### Cache item will be created (in addition to the existing cache item as the SearchTerms have  #####
@@ -147,7 +147,6 @@ Namespace Silos.AssetModel
                     ''#### If a Cache item does exist and it is newer than what is in the currently active 
                     ''#### Cache item then assign it to the Active Cache Item variable 
                     If X.AssetTypeID Is Nothing OrElse GeneralHelpers.ExactMatch(X.AssetTypeID, AssetTypeID) Then
-                        '###### Ticket 2016 08 31 09 57 03
                         If X.AssetModelName Is Nothing OrElse GeneralHelpers.ExactMatch(X.AssetModelName, AssetModelName) Then
                             ' A cached IsActive of False covers active and inactive rows, so it
                             ' serves either request, the way Nothing does for the other

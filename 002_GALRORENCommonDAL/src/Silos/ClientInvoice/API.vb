@@ -129,7 +129,7 @@ Public Class API
                     adp.Dispose()
                 End Try
 
-                ' Moved here to handle no data rule condition introduced by US9891 as this function (Data Access Finalisation)
+                ' Moved here to handle no data rule condition as this function (Data Access Finalisation)
                 ' performs validation
                 If Not ret.Success Then Return ret
 

@@ -198,7 +198,7 @@ Namespace Silos.ClientInvoiceLine
                         cacheItem.Finalise(currUserProfileName, dataSetCacheItemID, Nothing, ex)
                     Finally
                         If conn IsNot Nothing Then
-                            ' must explicitly close the connection (SC31192)
+                            ' must explicitly close the connection
                             conn.CloseConn()
                         End If
                         conn.Dispose()

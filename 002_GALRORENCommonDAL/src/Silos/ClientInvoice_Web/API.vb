@@ -49,7 +49,7 @@ Namespace Silos.ClientInvoice_Web
 
             Try
                 '-----------------------------------------------------------------------------------
-                'caching is not currently enabled for web calls, please see bug 20912
+                'caching is not currently enabled for web calls
                 '-----------------------------------------------------------------------------------
                 If APSV.IsWeb AndAlso Not WebUID.HasValue Then
                     ' A web call without a WebUID gets an empty finalised item. No cache lookup or

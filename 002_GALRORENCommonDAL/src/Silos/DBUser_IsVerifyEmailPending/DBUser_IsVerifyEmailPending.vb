@@ -38,12 +38,12 @@ Public Class API
 		' Expired items are removed first, so the lookup below never returns one whose
 		' ExpiryDateTime has passed.
 		Try
-			' --- {CR-02718 6.16.0 Watch for LINQ WHERE with no Parameters
+			' --- Watch for LINQ WHERE with no Parameters
 			For i As Integer = 1 To Me.CacheItemList.Count
 				Dim oItem As CacheItem = Nothing
 				If Me.CacheItemList.TryTake(oItem) AndAlso oItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(oItem)
 			Next
-			' ---}
+			' ---
 
 			For Each oItem As CacheItem In From item In CacheItemList Order By item.ExpiryDateTime Descending
 				' The procedure takes no parameters, so the item with the latest expiry serves any

@@ -34,12 +34,12 @@ Public Class API
 		APSV.LastActivityDateTime = Date.Now
 
 		Try
-			' --- {CR-02718 6.16.0 Watch for LINQ WHERE with no Parameters
+			' --- Watch for LINQ WHERE with no Parameters
 			For i As Integer = 1 To Me.CacheItemList.Count
 				Dim oItem As CacheItem = Nothing
 				If Me.CacheItemList.TryTake(oItem) AndAlso oItem.ExpiryDateTime > Date.Now Then Me.CacheItemList.Add(oItem)
 			Next
-			' ---}
+			' ---
 
 			For Each oItem As CacheItem In From SortItem In CacheItemList Order By SortItem.ExpiryDateTime Descending
 				' A truncated item holds only the first MaxRows rows of its own query, so it is

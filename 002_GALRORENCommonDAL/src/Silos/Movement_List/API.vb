@@ -208,7 +208,7 @@ Function [Get](Optional ByVal AddedFromDate As DateTime? = Nothing, _
                 DT.BeginLoadData()
                 adp.Fill(DT)
                 DT.EndLoadData()
-                '20231122#317-Lookup Paging Improvement
+                'Lookup Paging Improvement
                 Dim rows = DT.Rows.Count
                 ' If MaxRows is Nothing the comparison is not True, so nothing is trimmed.
                 ' Example: MaxRows 500 and 620 rows returned keeps the first 500 and sets

@@ -59,13 +59,13 @@ Namespace Silos.StockLocation_DispatchLayerList
         ' Clone item from cache if exists
         For Each cachedItem In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)
           If cachedItem.IsMaxRows Then
-            ' #3089 Ensure any maxrows=true cache is an exact match
+            ' Ensure any maxrows=true cache is an exact match
             If Not GeneralHelpers.ExactMatch(cachedItem.DispatchPalletStockLocationID, DispatchPalletStockLocationID) Then Continue For
 
             resultItem = cachedItem
             Exit For
           Else
-            ' #3089 Exit on first exact match
+            ' Exit on first exact match
             If GeneralHelpers.ExactMatch(cachedItem.DispatchPalletStockLocationID, DispatchPalletStockLocationID) Then
               resultItem = cachedItem
               Exit For

@@ -62,14 +62,14 @@ Namespace Silos.StockLocation_DispatchLayerSimpleList
           ' A truncated entry may be missing rows, so it is reused only when both the ID and the
           ' IsActive flag match.
           If cachedItem.IsMaxRows Then
-            ' #3089 Ensure any maxrows=true cache is an exact match
+            ' Ensure any maxrows=true cache is an exact match
             If Not GeneralHelpers.ExactMatch(cachedItem.DispatchPalletStockLocationID, DispatchPalletStockLocationID) OrElse
                Not GeneralHelpers.ExactMatch(cachedItem.IsActive, New Boolean?(IsActive)) Then Continue For
 
             resultItem = cachedItem
             Exit For
           Else
-            ' #3089 Exit on first exact match
+            ' Exit on first exact match
             If GeneralHelpers.ExactMatch(cachedItem.DispatchPalletStockLocationID, DispatchPalletStockLocationID) Then
               ' An entry cached with IsActive False can serve either flag, because ApplyLinq
               ' filters afterwards. For example, an entry cached by Get(5, False) also serves
