@@ -282,7 +282,7 @@ Public Class BusinessLogic
       End If
       .MainCancelButton.ControlPermissions.ModalPermissionType = PermissionType.Enabled
 
-      'AP-232 Data input fields should appear greyed out as the save button has been made available and wording on cancel button reset back to EXIT TO MAIN MENU. 
+      'Data input fields should appear greyed out as the save button has been made available and wording on cancel button reset back to EXIT TO MAIN MENU. 
       .Grid.ApplyPermissionType()
 
     End With

@@ -38,13 +38,13 @@ Public Class DataBinder
                         .ConsignmentClientIDFilterComboBox.SelectedValue,
                         .OwnerClientIDFilterComboBox.SelectedValue,
                         .IsNotPendingDeliveryFilterCheckBox.IsChecked.Value,
-                        .ServiceTypeIDFilterComboBox.SelectedValue,  'added for WI9619
-                        .ConsignmentArrivalFromDateFilterDatePicker.Value,  'added for WI9622
-                        .ConsignmentArrivalToDateFilterDatePicker.Value,  'added for WI9622
-                        .ProcessingCompleteFromDateFilterDatePicker.Value,  'added for WI9622
-                        .ProcessingCompleteToDateFilterDatePicker.Value,  'added for WI9622
-                        .AssetModelIDFilterComboBox.SelectedValue,  'added for WI9685
-                        .ManufacturerIDFilterComboBox.SelectedValue   'added for WI9685
+                        .ServiceTypeIDFilterComboBox.SelectedValue,
+                        .ConsignmentArrivalFromDateFilterDatePicker.Value,
+                        .ConsignmentArrivalToDateFilterDatePicker.Value,
+                        .ProcessingCompleteFromDateFilterDatePicker.Value,
+                        .ProcessingCompleteToDateFilterDatePicker.Value,
+                        .AssetModelIDFilterComboBox.SelectedValue,
+                        .ManufacturerIDFilterComboBox.SelectedValue
                         )
 
                 'Did the command complete successfully
@@ -184,8 +184,8 @@ Public Class DataBinder
             If Not _cfg.IsInitialised Then
                 .AssetStatusIDFilterComboBox.SelectedValue = Nothing
                 .AssetTypeIDFilterComboBox.SelectedValue = Nothing
-                .AssetModelIDFilterComboBox.SelectedValue = Nothing  'WI9685
-                .ManufacturerIDFilterComboBox.SelectedValue = Nothing  'WI9685
+                .AssetModelIDFilterComboBox.SelectedValue = Nothing
+                .ManufacturerIDFilterComboBox.SelectedValue = Nothing
                 .ConsignmentClientIDFilterComboBox.SelectedValue = Nothing
                 .OwnerClientIDFilterComboBox.SelectedValue = Nothing
                 .ServiceTypeIDFilterComboBox.SelectedValue = Nothing
@@ -229,7 +229,7 @@ Public Class DataBinder
                 .IsNotPendingDeliveryFilterCheckBox.IsChecked = False
             End If
 
-            'AssetModel (WI9685):
+            'AssetModel:
             If .AssetTypeIDFilterComboBox.SelectedValue IsNot Nothing Then
                 ' The model list depends on the selected asset type and is read after the type
                 ' dropdown is reloaded. On the first load the type was cleared above, so the model
@@ -241,10 +241,10 @@ Public Class DataBinder
             Else
                 ' Clearing the model keeps a stale model out of the AssetModelID argument that
                 ' Refresh_Grid passes with no type selected.
-                .AssetModelIDFilterComboBox.SelectedValue = Nothing  'WI9685
+                .AssetModelIDFilterComboBox.SelectedValue = Nothing
                 .AssetModelIDFilterComboBox.ControlPermissions.DependencyPermissionType = RalnoRo.WinForms.Security.PermissionType.ReadOnly
             End If
-            'END AssetModel (WI9685)
+            'END AssetModel
 
             'APPLY FILTER BUTTON
 

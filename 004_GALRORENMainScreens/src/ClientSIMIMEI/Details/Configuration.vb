@@ -124,7 +124,7 @@ Namespace ClientSIMIMEI.Details
         Public Overrides Sub ShowScreen()
             ' any final checks/ business rules applied here before rendering the screen
 
-            Fields.Tabs.SuspendDrawing() 'DRGWPF-1494 This needs to get resumed in Configuration.Refresh
+            Fields.Tabs.SuspendDrawing() 'This needs to get resumed in Configuration.Refresh
 
             ' Events are suppressed while the caches and grids are cleared, so clearing does not
             ' fire screen handlers on half-reset data.

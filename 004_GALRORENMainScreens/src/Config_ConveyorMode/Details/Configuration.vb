@@ -404,12 +404,12 @@ Public Class Configuration
   ''' must handle Nothing.
   ''' </summary>
   Friend Function GetNextControl(ByVal currentControl As Control, ByVal isForward As Boolean, Optional ByVal currentIndex As Integer = 0, Optional ByVal limit As Integer = 50) As Control
-    ' Limit the recursion to a set limit to prevent stack overflow - [cs-12086] - Tabstop on Approval Screen Generating errors
+    ' Limit the recursion to a set limit to prevent stack overflow - Tabstop on Approval Screen Generating errors
     currentIndex += 1
     If currentIndex > limit Then Return Nothing
     Dim ctl As Control = Screen.GetNextControl(ctl:=currentControl, forward:=isForward)
 
-    ' If the control is not a tab stop, then get the next control - [cs-10529] set position from one screen to another in right grid
+    ' If the control is not a tab stop, then get the next control - set position from one screen to another in right grid
     If ctl IsNot Nothing AndAlso Not ctl.TabStop Then
       ' Restarts the search from the skipped control, not the original one, so each step moves on
       ' through the tab order.

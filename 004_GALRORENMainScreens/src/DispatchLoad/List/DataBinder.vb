@@ -121,7 +121,6 @@ Public Class DataBinder
 
       End If
 
-      'changed for TFS 20335
       fields.Grid.ErrorData = Nothing
 
 

@@ -300,7 +300,6 @@ Public Class BusinessLogic
 
                 ' When the ALT + F key is pressed..
                 If e.Alt And e.KeyCode = Keys.F Then
-                    'SEL-7-281
                     If .Fields.FilterPanelFilterButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled Then
                         ' The shortcut only acts while the button is Enabled, so it cannot run a
                         ' filter the button would refuse. Selecting the button first moves focus
@@ -314,7 +313,6 @@ Public Class BusinessLogic
 
                 ' When the ALT + L key is pressed..
                 If e.Alt And e.KeyCode = Keys.L Then
-                    'SEL-7-281
                     If .Fields.FilterPanelClearButton.ControlPermissions.CurrentPermissionType = PermissionType.Enabled Then
                         ' Same rule as Alt+F. Clear only runs while its button is Enabled.
                         .Fields.FilterPanelClearButton.Select()

@@ -4,7 +4,7 @@ Imports RalnoRo.WinForms.Layout.Views
 Namespace SalesOrder.Details
     Partial Public Class View
 
-        '17/07/2024 SOW-317 Added function to display sales order transfer lines
+        'Displays the sales order transfer lines
         Private Function GetSalesOrderTransferLinePanel() As Panel
             ' Builds the transfer line panel as three sections. The first holds two button
             ' columns, an empty column and the asset type filter. The second holds the line grid.
@@ -184,7 +184,7 @@ Namespace SalesOrder.Details
 
         End Function
 
-        '17/07/2024 SOW-314 Stock location items
+        'Stock location items
         Private Function GetStockLocation_DeliveryPalletPanel() As Panel
             ' Builds the delivery pallet panel. It follows the same shape as the transfer line
             ' panel: an auto-height header section and a percent-height grid section, but with no

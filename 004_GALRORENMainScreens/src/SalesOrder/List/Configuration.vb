@@ -199,7 +199,7 @@ Namespace SalesOrder.List
             Try
                 Fields.Tabs.SuspendDrawing()
 
-                ' GALROREN-1050: GetNewSuperFilterValue is only used for bound controls, so clear it out when first loading screen.
+                ' GetNewSuperFilterValue is only used for bound controls, so clear it out when first loading screen.
                 If Not IsInitialised Then BusinessLogic.ResetSuperFilterValues()
 
                 ' Refresh filters and grid
@@ -207,7 +207,7 @@ Namespace SalesOrder.List
                     DataBinder.RefreshMainFilters()
                 End If
 
-                ' Do not auto filter when filter parameters are spawned (GALROREN-993)
+                ' Do not auto filter when filter parameters are spawned
                 If Not DataBinder.Filters_IsValid() OrElse Not SpawnParameters.HasSpawnCallValue AndAlso Not IsInitialised Then
                     IsContentShowing = False ' No autofilter - Non Specified Hd_ClientID
                     Fields.Tabs.SelectDefaultTab(False)

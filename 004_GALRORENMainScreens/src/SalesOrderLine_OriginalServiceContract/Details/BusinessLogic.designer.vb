@@ -83,7 +83,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
                                 .BusinessLogic.CancelButton_Click(Nothing, Nothing)
                             End If
                         End If
-                        'Pbi 508: Keyboard shortcuts standardisation
+                        'Keyboard shortcuts standardisation
                     ElseIf e.KeyCode = Keys.F4 Then
                         If App.MainForm.ScreenDock.GetColumnByLayoutPanel(RalnoRo.WinForms.Constants.View.EXPANDED_FILTER_PANEL).Width = 0 Then
                             _cfg.Fields.FilterPanelExpandButton.Highlight()

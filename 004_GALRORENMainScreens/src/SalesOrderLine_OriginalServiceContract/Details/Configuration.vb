@@ -122,7 +122,7 @@ Namespace SalesOrderLine_OriginalServiceContract.Details
                 ' BusinessLogic, since its constructor reads both to attach handlers. The Nothing
                 ' checks mean a repeated Initialise reuses the existing instances, so the handlers
                 ' are attached only once.
-                If _fields Is Nothing Then _fields = New Fields(Me) ' CC#1756 - Added Nothing checks to avoid creating new instance if exist and also move out creation from initialisation
+                If _fields Is Nothing Then _fields = New Fields(Me) ' Added Nothing checks to avoid creating new instance if exist and also move out creation from initialisation
                 If _customMethods Is Nothing Then _customMethods = New CustomMethods(Me)
                 If _dataBinder Is Nothing Then _dataBinder = New DataBinder(Me)
                 If _businessLogic Is Nothing Then _businessLogic = New BusinessLogic(Me)

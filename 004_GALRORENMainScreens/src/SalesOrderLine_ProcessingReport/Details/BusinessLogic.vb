@@ -153,7 +153,7 @@ Namespace SalesOrderLine_ProcessingReport.Details
       Try
         With _cfg
 
-          If e.KeyCode = Keys.F11 Then Exit Sub 'Bug 7408. Before, the F11 key was used to produce the custom report.
+          If e.KeyCode = Keys.F11 Then Exit Sub 'Before, the F11 key was used to produce the custom report.
 
           ' The = binds tighter than And, so this reads as Alt combined with the key test. And
           ' evaluates both Boolean sides.

@@ -43,7 +43,7 @@ Implements RalnoRo.WinForms.Interfaces.IFields
     Public Property FilterPanelExpandButton As Button
     Public Property Filter_ValidationLabel As Label
 
-    Public Property AppScreenID As Integer? = 5607 '23-OCT-23 CPS-161
+    Public Property AppScreenID As Integer? = 5607
 
     Public Property Tabs As TabStrip
 
@@ -100,7 +100,6 @@ Implements RalnoRo.WinForms.Interfaces.IFields
         FilterPanelClearButton = New Button() With {.Caption = "C&lear", .Height = 29}
         Filter_ValidationLabel = New Label With {.Caption = "", .Font = StyleHelper.GetFont(8.0F, True, False), .ForeColor = Color.FromArgb(255, 247, 91)}
 
-        '23-OCT-23 CPS-33
         FilterPanelExpandedFilterLabel.ControlPermissions.DesignPermissionType = PermissionType.None
         FilterPanelCollapsedFilterLabel.ControlPermissions.DesignPermissionType = PermissionType.None
         Filter_ValidationLabel.ControlPermissions.DesignPermissionType = PermissionType.None

@@ -105,7 +105,6 @@ Namespace ServiceContract.Details
                 ' TextChanged fires on every edit, so the handler sees intermediate text, for
                 ' example "3" and then "30" while typing 30, and an empty string after clearing.
                 AddHandler .Fields.StoreAfterDaysTextBox.TextChanged, AddressOf .BusinessLogic.StoreAfterDaysTextBox_TextChanged
-                '18/10/2023 - Bug52947 ^
                 AddHandler .Fields.IsAssetModelReqCheckBox.ToggleStateChanged, AddressOf .BusinessLogic.IsAssetModelReqCheckBox_ToggleStateChanged
                 ' Each settings checkbox needs its own line here; one left out can still be
                 ' changed on screen without BusinessLogic being told.

@@ -650,7 +650,6 @@ Namespace StockLocation_AssignDispatchLoad.Details
             With _cfg.Fields
 
                 'CONTROLS NOT INITIALISED IF ANY CHILD CONTROL IS UNINITIALISED
-                'CHANGE: BUG-002596
                 'BY DEFAULT ALLOW SAVE UNLESS CHILDREN ARE IN AN INVALID STATE
                 If .Grid.ControlPermissions.CurrentPermissionType = PermissionType.Disabled _
                 OrElse .Grid.Data Is Nothing Then

@@ -186,7 +186,6 @@ Partial Public Class Configuration
         ' resets do not run the screen's change handlers.
         RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = True
 
-        'KOG-3138
         'Reset the bind - stops a possible Sort or visibility issue re keeping DataSource after screen is closed and the ValueMember/DisplayMember arise
         FILTER_PANEL_DATA.LocationID_CACHEITEM = Nothing
         Grid_DATA.CacheItem = Nothing
@@ -233,7 +232,6 @@ Partial Public Class Configuration
 
             Else
                 If Not Me.IsInitialised Then
-                    'KOG-3316
                     If SpawnParameters.HasVisibleFilterSpawnCallValue Then IsFilterButtonClicked = True
                 End If
                 Me.IsContentShowing = Me.IsFilterButtonClicked
@@ -259,7 +257,7 @@ Partial Public Class Configuration
                     Me.BusinessLogic.Grid_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Loaded, Nothing)
             End Select
 
-            'PHASE 1 refresh control for KOG-1935 #29
+            'Refresh control
             Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
 
             ' Runs after the grid load, so the state reflects the data just loaded.
@@ -273,14 +271,13 @@ Partial Public Class Configuration
             End If
 
             If Me.IsContentShowing Then
-                'KOG-2399
                 If RalnoRo.WinForms.Settings.WFSV.IsAutoCollapseFilterPanel Then
                     RalnoRo.WinForms.Base.App.MainForm.CollapseFilterPanel(Me.IsContentShowing)
                 Else
                     RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
                 End If
             Else
-                'KOG-2898 When Search button is clicked and there are no errors  
+                'When Search button is clicked and there are no errors  
                 RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
             End If
 
@@ -297,7 +294,6 @@ Partial Public Class Configuration
             ' Cleanup runs only for an abort that is not a validation outcome.
             If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
 
-                'KOG-4503
                 Me.DataBinder.IsDirty = False  'Reset to indicate screen is clean
                 Me.BusinessLogic.Grid_RefreshControlPermissions(RalnoRo.WinForms.Constants.UserInteractionType.Loaded, Nothing)    'Only disable the control and not the grid
                 MainForm.ScreenCriticalError(Me)

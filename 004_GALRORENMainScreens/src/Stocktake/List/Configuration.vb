@@ -191,7 +191,6 @@ Public Class Configuration
         ' resets do not run the screen's change handlers.
         RalnoRo.WinForms.Settings.WFSV.IsSuppressEvents = True
 
-        'KOG-3138
         'Reset the bind - stops a possible Sort or visibility issue re keeping DataSource after screen is closed and the ValueMember/DisplayMember arise
         FILTER_PANEL_DATA.LocationID_CACHEITEM = Nothing
         FILTER_PANEL_DATA.StocktakeTypeID_CACHEITEM = Nothing
@@ -241,7 +240,6 @@ Public Class Configuration
 
             Else
                 If Not Me.IsInitialised Then
-                    'KOG-3316
                     If SpawnParameters.HasVisibleFilterSpawnCallValue Then IsFilterButtonClicked = True
                 End If
                 Me.IsContentShowing = Me.IsFilterButtonClicked
@@ -263,7 +261,7 @@ Public Class Configuration
                     If Me.IsAbortAndClose Then Exit Try ' In case refresh messed it up
             End Select
 
-            'PHASE 1 refresh control for KOG-1935 #29
+            'Refresh control
             Me.ScreenWindow.ScreenPanel.FindPanelById(RalnoRo.WinForms.Constants.View.FILTER_PANEL, Nothing).ResetScrollbars()
 
             Me.SelectInitialControl()
@@ -274,14 +272,13 @@ Public Class Configuration
             End If
 
             If Me.IsContentShowing Then
-                'KOG-2399
                 If RalnoRo.WinForms.Settings.WFSV.IsAutoCollapseFilterPanel Then
                     RalnoRo.WinForms.Base.App.MainForm.CollapseFilterPanel(Me.IsContentShowing)
                 Else
                     RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
                 End If
             Else
-                'KOG-2898 When Search button is clicked and there are no errors  
+                'When Search button is clicked and there are no errors  
                 RalnoRo.WinForms.Base.App.MainForm.ExpandFilterPanel(Me.IsContentShowing)
             End If
 
@@ -298,7 +295,6 @@ Public Class Configuration
             ' Cleanup runs only for an abort that is not a validation outcome.
             If Me.IsAbortAndClose AndAlso Me.IsNotValidation Then
 
-                'KOG-4503
                 Me.DataBinder.IsDirty = False  'Reset to indicate screen is clean
                 MainForm.ScreenCriticalError(Me)
 

@@ -159,7 +159,7 @@ Namespace StocktakeAssetAudit.Details
 				' 2. Cacheitem is dirty (It has been updated elsewhere and sync is required)
 				' 3. Screendata is not valid (something has caused screendata to be re-initialised
 				'    such as Clear on grid.  We need to resync to get the control state in sync with
-				'    screendata (BN Visual BUG 1899 IsNull dataset name not defaulted)
+				'    screendata (BN Visual BUG IsNull dataset name not defaulted)
 				If Not IsInitialised OrElse _dataBinder.IsDirty OrElse Not SCREENDATA.IsValid() Then
 					_dataBinder.RefreshControls()
 				End If

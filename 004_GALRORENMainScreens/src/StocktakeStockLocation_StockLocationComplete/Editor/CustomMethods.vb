@@ -34,7 +34,7 @@ Public Class CustomMethods
         With _cfg.Fields
 
             Dim warningMessageBuffer As String = Nothing
-            'PB-206 Change to get only the single row
+            'Get only the single row
             Dim stocktakeItemCountCacheItem As GALROREN.Common.DAL.Framework.CacheItem = GALROREN.Common.Helpers.APSV.DataLayer.StocktakeStockLocation_StocktakeItemCount.Get(.StocktakeStockLocationID)
             ' On a failed load it returns at once. The warning box and the pending counts are then
             ' left untouched.
