@@ -130,7 +130,7 @@ Namespace Rendering
                         .FontSize = 7
                     }
                 }
-                Return _reportHelper.CreateTextBox(FooterTextItem.Text, CInt(footerWidth), FooterTextItem.Presentation, Nothing, Nothing, 0, False, 11, False, STANDARD_FOOTER_TEXT_HEIGHT, False, False, False, False, False, False, False, False)
+                Return _reportHelper.CreateTextBox(FooterTextItem.Text, footerWidth, FooterTextItem.Presentation, Nothing, Nothing, 0, False, 11, False, STANDARD_FOOTER_TEXT_HEIGHT, False, False, False, False, False, False, False, False)
             Else
                 ' Day-first date with a 24-hour clock; a Nothing value formats as empty, which
                 ' leaves only the label.
@@ -141,7 +141,7 @@ Namespace Rendering
                         .FontSize = 7
                     }
                 }
-                Return _reportHelper.CreateTextBox(runDateString, CInt(footerWidth), runDateTextItem.Presentation, Nothing, Nothing, 0, False, 11, False, STANDARD_FOOTER_TEXT_HEIGHT, False, False, False, False, False, False, False, False)
+                Return _reportHelper.CreateTextBox(runDateString, footerWidth, runDateTextItem.Presentation, Nothing, Nothing, 0, False, 11, False, STANDARD_FOOTER_TEXT_HEIGHT, False, False, False, False, False, False, False, False)
             End If
 
         End Function

@@ -181,7 +181,7 @@ Public Class LinearChartSection
             If Not _dataTable.Columns.Contains(ANNOTATIONDATE) Then
                 _dataTable.Columns.Add(ANNOTATIONDATE, GetType(DateTime))
                 For r = 0 To _dataTable.Rows.Count - 1
-                    _dataTable.Rows(r)(ANNOTATIONDATE) = Convert.ToDateTime(annotationMinDate).AddDays(r)
+                    _dataTable.Rows(r)(ANNOTATIONDATE) = annotationMinDate.AddDays(r)
                 Next
             End If
         Else
