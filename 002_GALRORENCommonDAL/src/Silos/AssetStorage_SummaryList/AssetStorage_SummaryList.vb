@@ -51,7 +51,7 @@ Public Class API
                 If CacheItemList.TryTake(c) AndAlso c.ExpiryDateTime > Date.Now Then CacheItemList.Add(c)
             Next
             'Look for a candidate to use from the cache
-            For Each c In CacheItemList.OrderByDescending(Function(it) CType(it, CacheItem).ExpiryDateTime)
+            For Each c In CacheItemList.OrderByDescending(Function(it) it.ExpiryDateTime)
                 ' A truncated result is missing rows, so it can serve only the identical request.
                 ' Filtering it in memory could hide rows that were never fetched.
                 If c.IsMaxRows Then

@@ -23,7 +23,7 @@ Public Class API
 		Get
 			' True only when exactly one entry matches. No match and duplicate CacheItemIDs both
 			' give False.
-			Return CacheItemList.Where(Function(item) CBool(item.CacheItemID = id)).Count = 1
+			Return CacheItemList.Where(Function(item) item.CacheItemID = id).Count = 1
 		End Get
 	End Property
 	Public Sub New(appDbCredentials As AppDBCredentials)
@@ -49,14 +49,14 @@ Public Class API
 			'remove expired cache 
 			For i As Integer = 1 To CacheItemList.Count
 				Dim ci As CacheItem = Nothing
-				If CacheItemList.TryTake(ci) AndAlso Not CBool(ci.ExpiryDateTime <= Date.Now) Then CacheItemList.Add(ci)
+				If CacheItemList.TryTake(ci) AndAlso Not ci.ExpiryDateTime <= Date.Now Then CacheItemList.Add(ci)
 			Next
 
 			'check nonmaxrows cache exists 
 			For Each ci In CacheItemList.OrderByDescending(Function(item) item.ExpiryDateTime)
 				' Both branches reuse any entry whose ClientInvoiceID matches, so a truncated
 				' result is served again until it expires.
-				If CBool(ci.IsMaxRows) Then
+				If ci.IsMaxRows Then
 					If Not GeneralHelpers.ExactMatch(ci.ClientInvoiceID, ClientInvoiceID) Then
 						Continue For
 					Else
@@ -144,7 +144,7 @@ Public Class API
 			End If
 
 			' Also runs on cache hits, so callers are told each time a truncated result is served.
-			If CBool(resultItem.IsMaxRows) Then APSV.HandleDALIsMaxRows?.Invoke(resultItem)
+			If resultItem.IsMaxRows Then APSV.HandleDALIsMaxRows?.Invoke(resultItem)
 
 			Return resultItem
 

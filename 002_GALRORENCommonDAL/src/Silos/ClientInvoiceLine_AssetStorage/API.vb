@@ -59,7 +59,7 @@ Namespace Silos.ClientInvoiceLine_AssetStorage
                     Dim oCommand As SqlCommand
                     Dim oDataAdapter As New SqlDataAdapter
                     Dim oDataTable As New DataTable
-                    Dim SearchStartDateTime As Long = CLng(Date.Now.Ticks)
+                    Dim SearchStartDateTime As Long = Date.Now.Ticks
                     oCacheItem.Parameters = oCacheItem.SQLParameters
                     Try
                         APSV.ShowDALHourGlass?.Invoke()

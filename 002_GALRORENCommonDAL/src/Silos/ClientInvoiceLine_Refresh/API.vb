@@ -67,7 +67,7 @@ Namespace Silos.ClientInvoiceLine_Refresh
 
 				Dim conn = New Connection
 				Dim cmd As New SqlClient.SqlCommand
-				Dim StartTime As Int64 = CDate(DateTime.Now).Ticks
+				Dim StartTime As Int64 = DateTime.Now.Ticks
 
 				' A new builder is created for each call, so ProcResult.Information holds only
 				' the server messages from this run.

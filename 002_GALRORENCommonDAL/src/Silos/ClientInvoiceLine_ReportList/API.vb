@@ -84,7 +84,7 @@ Namespace Silos.ClientInvoiceLine_ReportList
 					Dim conn As New Connection
 					Dim cmd As SqlClient.SqlCommand, sda As New SqlClient.SqlDataAdapter, dt As New DataTable
 
-					Dim StartTime As Int64 = CDate(DateTime.Now).Ticks
+					Dim StartTime As Int64 = DateTime.Now.Ticks
 
 					result.Parameters = result.SQLParameters
 

@@ -82,7 +82,7 @@ Public Class API
         cmd.ExecuteNonQuery()
 
         '' set return value if needed
-        If CType(cmd.Parameters("@ClientInvoiceID").Value, Object) Is DBNull.Value Then
+        If cmd.Parameters("@ClientInvoiceID").Value Is DBNull.Value Then
           procResult.ReturnValue = Nothing
         Else
           procResult.ReturnValue = CType(cmd.Parameters("@ClientInvoiceID").Value, Integer?)

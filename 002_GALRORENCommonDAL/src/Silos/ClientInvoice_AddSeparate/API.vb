@@ -80,7 +80,7 @@ Public Class API
         cmd.ExecuteNonQuery()
 
         '' set return value if needed
-        If CType(cmd.Parameters("@ClientInvoiceCount").Value, Object) Is DBNull.Value Then
+        If cmd.Parameters("@ClientInvoiceCount").Value Is DBNull.Value Then
           procResult.ReturnValue = Nothing
         Else
           procResult.ReturnValue = CType(cmd.Parameters("@ClientInvoiceCount").Value, Integer?)

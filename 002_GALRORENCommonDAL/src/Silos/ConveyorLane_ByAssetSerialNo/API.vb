@@ -70,9 +70,9 @@ Public Class API
 
 				' Row 0 of the security lookup supplies the user name logged with the result and
 				' the role ID checked next.
-				UserName = CType(ci.Data.Rows(0), DataRow).Field(Of String)(Silos.DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
+				UserName = ci.Data.Rows(0).Field(Of String)(Silos.DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
 
-				ci = APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, CType(ci.Data.Rows(0), DataRow).Field(Of Integer)(Silos.DBUser_DALSecurity.Fields.USERROLEID))
+				ci = APSV.DataLayer.DBUserRoleSecurity_IsFullAccess.Get(523, ci.Data.Rows(0).Field(Of Integer)(Silos.DBUser_DALSecurity.Fields.USERROLEID))
 
 				If Not ci.Success Then
 					pr.Finalise(UserName, Nothing, ci.ExtendedErrorMessage, Nothing, Nothing, False)

@@ -132,12 +132,12 @@ Namespace Silos.ErrorLog
                     ' filter is set, rows whose column is null are excluded.
                     dr = (From row In MasterData
                         Where _
-                         (CType(LinqCacheItem.ErrorLogID, Nullable(Of Integer)) Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.ERRORLOGID) = LinqCacheItem.ErrorLogID) _
-                    AndAlso (CType(LinqCacheItem.ErrorNo, Nullable(Of Integer)) Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.ERRORNO) = LinqCacheItem.ErrorNo) _
-                    AndAlso (CType(LinqCacheItem.ErrorTypeID, Nullable(Of Integer)) Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.ERRORTYPEID) = LinqCacheItem.ErrorTypeID) _
+                         (LinqCacheItem.ErrorLogID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.ERRORLOGID) = LinqCacheItem.ErrorLogID) _
+                    AndAlso (LinqCacheItem.ErrorNo Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.ERRORNO) = LinqCacheItem.ErrorNo) _
+                    AndAlso (LinqCacheItem.ErrorTypeID Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.ERRORTYPEID) = LinqCacheItem.ErrorTypeID) _
                     AndAlso (Not LinqCacheItem.IsError OrElse row.Field(Of Boolean)(Fields.ISERROR) = LinqCacheItem.IsError) _
-                    AndAlso (CType(LinqCacheItem.MajorVersion, Nullable(Of Integer)) Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.MAJORVERSION) = LinqCacheItem.MajorVersion) _
-                    AndAlso (CType(LinqCacheItem.MinorVersion, Nullable(Of Integer)) Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.MINORVERSION) = LinqCacheItem.MinorVersion) _
+                    AndAlso (LinqCacheItem.MajorVersion Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.MAJORVERSION) = LinqCacheItem.MajorVersion) _
+                    AndAlso (LinqCacheItem.MinorVersion Is Nothing OrElse row.Field(Of Nullable(Of Integer))(Fields.MINORVERSION) = LinqCacheItem.MinorVersion) _
                     AndAlso (LinqCacheItem.UserName Is Nothing OrElse If(row.Field(Of String)(Fields.USERNAME), "").ToUpper = LinqCacheItem.UserName.ToUpper) _
                     AndAlso (LinqCacheItem.WebUserName Is Nothing OrElse If(row.Field(Of String)(Fields.WEBUSERNAME), "").ToUpper = LinqCacheItem.WebUserName.ToUpper)
                      Select row).ToList()

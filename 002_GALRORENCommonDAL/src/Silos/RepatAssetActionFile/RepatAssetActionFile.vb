@@ -74,7 +74,7 @@ Namespace Silos.RepatAssetActionFile
 				Next
 
 				'get a live item if one exists
-				For Each cacheItem In CacheItemList.OrderByDescending(Function(c) CDate(c.ExpiryDateTime))
+				For Each cacheItem In CacheItemList.OrderByDescending(Function(c) c.ExpiryDateTime)
 					If cacheItem.IsMaxRows Then
 						If cacheItem.RepatAssetActionID.ExactMatch(RepatAssetActionID) Then
 							item = cacheItem

@@ -67,7 +67,7 @@ Namespace Silos.SalesOrderLineFile
             From row As DataRow In Me.MasterData
             Where (Not WebUID.HasValue OrElse
               Not row.Field(Of Integer?)(SalesOrderLineFile.Fields.CLIENTID).HasValue OrElse
-              securityClientIDs.Contains(CType(row.Field(Of Integer?)(SalesOrderLineFile.Fields.CLIENTID), Integer?))
+              securityClientIDs.Contains(row.Field(Of Integer?)(SalesOrderLineFile.Fields.CLIENTID))
           )
             Select row
           ).ToList()

@@ -92,7 +92,7 @@ Namespace Silos.SalesOrderLine_CheckedInList
                     Dim da As New SqlDataAdapter
                     Dim dt As New DataTable
                     Dim sqlCmd As SqlCommand
-                    Dim startTicks As Long = CDate(DateTime.Now).Ticks
+                    Dim startTicks As Long = DateTime.Now.Ticks
 
                     ' SQLParameters builds new SqlParameter objects on every read. The command
                     ' below therefore gets its own set, because SqlClient lets a parameter belong

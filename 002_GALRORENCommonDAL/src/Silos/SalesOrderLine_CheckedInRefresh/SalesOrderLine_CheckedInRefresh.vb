@@ -55,7 +55,7 @@ Namespace Silos.SalesOrderLine_CheckedInRefresh
                 APSV.ShowDALHourGlass?.Invoke
                 Dim DALConn As New Framework.Connection
                 Dim sqlCmd As New SqlCommand
-                Dim startTicks As Long = CDate(DateTime.Now).Ticks
+                Dim startTicks As Long = DateTime.Now.Ticks
 
                 ' A new builder for each run, so messages from an earlier run are not returned
                 ' again.

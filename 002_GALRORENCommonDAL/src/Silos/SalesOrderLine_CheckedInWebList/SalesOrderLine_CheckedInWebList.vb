@@ -104,7 +104,7 @@ Namespace Silos.SalesOrderLine_CheckedInWebList
                     Dim da As New SqlDataAdapter
                     Dim dt As New DataTable
                     Dim sqlCmd As SqlCommand
-                    Dim startTicks As Long = CDate(DateTime.Now).Ticks
+                    Dim startTicks As Long = DateTime.Now.Ticks
 
                     ' SQLParameters makes new objects on each read, so the command below gets its
                     ' own set.

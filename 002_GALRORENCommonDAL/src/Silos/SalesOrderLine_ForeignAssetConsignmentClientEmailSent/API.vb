@@ -23,7 +23,7 @@ Namespace Silos.SalesOrderLine_ForeignAssetConsignmentClientEmailSent
     Default Public ReadOnly Property CacheExists(id As Long) As Boolean
       Get
         ' This is True only when exactly one item has this ID. A duplicate ID makes it False.
-        Return CInt(CacheItemList.Where(Function(item As Framework.CacheItem) item.CacheItemID = id).Count) = 1
+        Return CacheItemList.Where(Function(item As Framework.CacheItem) item.CacheItemID = id).Count = 1
       End Get
     End Property
 

@@ -212,14 +212,14 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
 									 True
 							 )) AndAlso
 													 (If(
-									 Not CBool(HasMixedOwnerClient),
+									 Not HasMixedOwnerClient,
 																 True,
-																 If(CBool(HasMixedOwnerClient AndAlso row.Field(Of Boolean)(Fields.HASMIXEDOWNERCLIENT)), True, False)
+																 If(HasMixedOwnerClient AndAlso row.Field(Of Boolean)(Fields.HASMIXEDOWNERCLIENT), True, False)
 													 )) AndAlso
 													 (If(
-									 Not CBool(HasMixedRepatriation),
+									 Not HasMixedRepatriation,
 																 True,
-																 If(CBool(HasMixedRepatriation AndAlso row.Field(Of Boolean)(Fields.HASMIXEDREPATRIATION)), True, False)
+																 If(HasMixedRepatriation AndAlso row.Field(Of Boolean)(Fields.HASMIXEDREPATRIATION), True, False)
 													 ))
 								  Select row).Select(Function(row) row).ToList()
 							Catch ex As Exception

@@ -78,7 +78,7 @@ Public Class API
         End If
         ' Assumes a successful lookup has at least one row; an exception here is not caught in
         ' this method and reaches the caller.
-        usernameText = CStr(result.Data.Rows(0).Field(Of String)(DBUser_DALSecurity.Fields.COMPOSITEUSERNAME))
+        usernameText = result.Data.Rows(0).Field(Of String)(DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
       End If
       For i As Integer = 1 To CacheItemList.Count
         'delete all cache records where the expirty datetime has past

@@ -69,7 +69,7 @@ Namespace Silos.StockTake_Simple
                   Else
                     ' Reads only the first row; a successful lookup is expected to return at least
                     ' one.
-                    userName = DirectCast(returnData.Data.Rows(0), DataRow).Field(Of String)(DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
+                    userName = returnData.Data.Rows(0).Field(Of String)(DBUser_DALSecurity.Fields.COMPOSITEUSERNAME)
                   End If
 
                 End If

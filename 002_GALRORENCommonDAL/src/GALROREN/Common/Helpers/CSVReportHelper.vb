@@ -1851,7 +1851,7 @@ Partial Public Class CSVReportHelper
             ' non-nullable, so a DBNull in ASSETEVENTTODATETIME throws here rather than returning
             ' an error result. The time part is written as "HH mm" with a space, since a colon is
             ' not allowed in a Windows file name.
-            Dim FileName = $"Asset Events Report - {DirectCast(cItemConfig.Data.Rows(0), DataRow).Field(Of Date)(DAL.Silos.Config.Fields.ASSETEVENTTODATETIME):dd MMMM yyyy HH mm}.csv"
+            Dim FileName = $"Asset Events Report - {cItemConfig.Data.Rows(0).Field(Of Date)(DAL.Silos.Config.Fields.ASSETEVENTTODATETIME):dd MMMM yyyy HH mm}.csv"
 
             ' This query takes no arguments. The timestamp in the file name comes only from the
             ' config row read above, not from this result.
@@ -2034,7 +2034,7 @@ Partial Public Class CSVReportHelper
             ' Field(Of String) gives Nothing for a DBNull INVOICEREF. In that case the
             ' interpolated name starts with the space before "Asset Activity Breakdown
             ' Report.csv".
-            Dim FileName = $"{DirectCast(cItemInvoice.Data.Rows(0), DataRow).Field(Of String)(DAL.Silos.ClientInvoice.Fields.INVOICEREF)} Asset Activity Breakdown Report.csv"
+            Dim FileName = $"{cItemInvoice.Data.Rows(0).Field(Of String)(DAL.Silos.ClientInvoice.Fields.INVOICEREF)} Asset Activity Breakdown Report.csv"
 
             ' Uses the same clientInvoiceID as the header lookup, so the file name and its
             ' contents always refer to one invoice.

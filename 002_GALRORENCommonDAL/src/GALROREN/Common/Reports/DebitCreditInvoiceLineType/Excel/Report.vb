@@ -30,7 +30,7 @@ Namespace Global.GALROREN.Common.Reports.DebitCreditInvoiceLineType.Excel
 			_invoiceTypeID = InvoiceTypeID
 			' A Nothing InvoiceTypeID is passed through unchanged, because the CType only restates
 			' the nullable type.
-			_debitCreditInvoiceLineType_ListCacheItem = APSV.DataLayer.DebitCreditInvoiceLineType_List.Get(CType(_invoiceTypeID, System.Nullable(Of Integer)))
+			_debitCreditInvoiceLineType_ListCacheItem = APSV.DataLayer.DebitCreditInvoiceLineType_List.Get(_invoiceTypeID)
 
 			If Not _debitCreditInvoiceLineType_ListCacheItem.Success Then Throw New CacheItemException(_debitCreditInvoiceLineType_ListCacheItem)
 

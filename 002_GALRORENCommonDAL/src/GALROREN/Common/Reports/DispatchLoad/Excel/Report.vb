@@ -43,7 +43,7 @@ Namespace Global.GALROREN.Common.Reports.DispatchLoad.Excel
 			' The arguments follow the data layer's order (haulier, load type, dates, status, load
 			' no, chargeable), not the constructor's. Adding or moving a filter must keep to that
 			' order. A failed load throws on the next line.
-			_dispatchLoad_ListCacheItem = APSV.DataLayer.DispatchLoad_List.Get(CType(_haulierID, System.Nullable(Of Integer)), CType(_loadTypeID, System.Nullable(Of Integer)), CType(_dateFrom, System.Nullable(Of Date)), CType(_dateTo, System.Nullable(Of Date)), CType(_filterDispatchLoadStatusID, System.Nullable(Of Integer)), CType(_dispatchLoadNo, System.Nullable(Of Integer)), _isChargeable)
+			_dispatchLoad_ListCacheItem = APSV.DataLayer.DispatchLoad_List.Get(_haulierID, _loadTypeID, _dateFrom, _dateTo, _filterDispatchLoadStatusID, _dispatchLoadNo, _isChargeable)
 
 			If Not _dispatchLoad_ListCacheItem.Success Then Throw New CacheItemException(_dispatchLoad_ListCacheItem)
 
