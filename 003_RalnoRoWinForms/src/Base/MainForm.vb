@@ -708,7 +708,7 @@ Namespace Base
         Public Sub SetNonActiveWindows(ByVal permissionType As PermissionType)
             For Each window As ScreenWindow In ScreenDock.DockWindows
                 ' Only ReadOnly disables the tabs. Any other permission type enables them.
-                window.TabStripItem.Enabled = CBool(permissionType <> PermissionType.ReadOnly)
+                window.TabStripItem.Enabled = permissionType <> PermissionType.ReadOnly
             Next
         End Sub
 
