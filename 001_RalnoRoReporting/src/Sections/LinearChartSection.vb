@@ -164,8 +164,7 @@ Public Class LinearChartSection
         sec.Items.Add(_linearGraph)
         report.AddSection(sec)
 
-        Dim subRep = report.RenderToSubReport(False)
-        Return subRep
+        Return report.RenderToSubReport(False)
     End Function
 
     Private Sub ApplyAnnotations(vertAxis As GraphAxis, categoryGrouping As GraphGroup)

@@ -367,8 +367,7 @@ Namespace Sections
             Dim _result As String = Nothing
 
             If text IsNot Nothing Then
-                Dim _resultx = text.TrimEnd()
-                _result = _resultx
+                _result = text.TrimEnd()
             End If
 
             Return _result

@@ -169,8 +169,7 @@ Namespace Sections
 
             _report.AddSection(logosd)
 
-            Dim subReport As SubReport = _report.RenderToSubReport()
-            Return subReport
+            Return _report.RenderToSubReport()
         End Function
 
     End Class
