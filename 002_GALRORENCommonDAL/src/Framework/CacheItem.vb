@@ -151,8 +151,7 @@ Public Class CacheItem
 
   Public ReadOnly Property EmptyDataErrorMessage As String
     Get
-      Dim result As String = $"A data error occurred while getting '{ RootDisplayName }' record(s):{ vbNewLine }{ vbNewLine }* { ProcName } did not return any data"
-      Return result
+      Return $"A data error occurred while getting '{ RootDisplayName }' record(s):{ vbNewLine }{ vbNewLine }* { ProcName } did not return any data"
     End Get
   End Property
   Public Function EmptyUserDataErrorMessage(Optional customErrorPrefix As String = Nothing) As String

@@ -29,8 +29,7 @@ Public Class CacheItem
         Get
             ' A new parameter list is built on every read, so the same SqlParameter is never added
             ' to two commands, which SqlClient rejects.
-            Dim Result As New List(Of SqlClient.SqlParameter) From {CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, SalesOrderID)}
-            Return Result
+            Return New List(Of SqlClient.SqlParameter) From {CreateParameter("SalesOrderID", SqlDbType.Int, ParameterDirection.Input, SalesOrderID)}
         End Get
     End Property
 

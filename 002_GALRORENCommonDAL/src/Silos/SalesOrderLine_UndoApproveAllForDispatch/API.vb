@@ -20,8 +20,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
         Default Public ReadOnly Property CacheExists(ByVal id As Long) As Boolean
             Get
                 ' Exactly one match is required, so two cached items with the same id give False.
-                Dim res = (From item In CacheItemList Where item.CacheItemID = id).Count = 1
-                Return res
+                Return (From item In CacheItemList Where item.CacheItemID = id).Count = 1
             End Get
         End Property
 

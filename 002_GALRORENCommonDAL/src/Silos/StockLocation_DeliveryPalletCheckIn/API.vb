@@ -190,8 +190,7 @@ Namespace Silos.StockLocation_DeliveryPalletCheckIn
 
                 ' Filtering works on what ApplyLinq returns, while the cached MasterData keeps the
                 ' full fetched rows for later calls.
-                Dim results = CacheItem.ApplyLinq(DeliveryPalletStockLocationID, DeliveryPalletStockLocationName)
-                Return results
+                Return CacheItem.ApplyLinq(DeliveryPalletStockLocationID, DeliveryPalletStockLocationName)
 
             Finally
                 ' The hourglass is hidden on every exit, including the early returns that come

@@ -11,8 +11,7 @@ Public Class CacheItem
     Public ReadOnly Property SQLParameters() As List(Of SqlParameter)
         Get
             'Used to populate CacheItem with params of original proc call.
-            Dim params As New List(Of SqlParameter) From {DAL.Helpers.ParameterHelper.CreateParameter("TemplateFileID", SqlDbType.Int, ParameterDirection.Input, TemplateFileID)}
-            Return params
+            Return New List(Of SqlParameter) From {DAL.Helpers.ParameterHelper.CreateParameter("TemplateFileID", SqlDbType.Int, ParameterDirection.Input, TemplateFileID)}
         End Get
     End Property
 

@@ -857,9 +857,8 @@ Public Class SecurityHelper
 
 
                 End If
-                Dim result = New GALROREN.Common.Structures.JobHelperResult
 
-                Return result
+                Return New GALROREN.Common.Structures.JobHelperResult
 
             End Using
 
@@ -903,11 +902,10 @@ Public Class SecurityHelper
 
 
                 End If
-                Dim result = New GALROREN.Common.Structures.JobHelperResult
 
 
 
-                Return result
+                Return New GALROREN.Common.Structures.JobHelperResult
 
             End Using
 
@@ -945,11 +943,10 @@ Public Class SecurityHelper
 
 
                 End If
-                Dim result = New GALROREN.Common.Structures.JobHelperResult
 
 
 
-                Return result
+                Return New GALROREN.Common.Structures.JobHelperResult
 
             End Using
 
