@@ -55,8 +55,7 @@ Public Module MessageBoxHelper
   Private Function Show(messagePrompt As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon, defaultButton As MessageBoxDefaultButton) As DialogResult
     ' The prompt passes through FormatError, so the nullable-value runtime message is shown
     ' reworded.
-    Dim result As DialogResult = MessageBox.Show(App.MainForm.CurrentForm, ErrorHelper.FormatError(messagePrompt), caption, buttons, icon, defaultButton)
-    Return result
+    Return MessageBox.Show(App.MainForm.CurrentForm, ErrorHelper.FormatError(messagePrompt), caption, buttons, icon, defaultButton)
   End Function
 
 #End Region 'Private Methods

@@ -45,8 +45,7 @@ Namespace Helpers
                     }
                 ' Example: if only the reporting source is busy, the list holds five Active values
                 ' and one HourGlass, so Max returns HourGlass.
-                Dim currentType As CursorType = cursorList.Max
-                Return currentType
+                Return cursorList.Max
             End Get
         End Property
 

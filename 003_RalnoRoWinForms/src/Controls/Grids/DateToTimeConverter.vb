@@ -36,9 +36,7 @@ Public Class DateToTimeConverter
         Dim result As Date
         result = CType(value, DateTime)
         ' Keeps only hour, minute and second. The date and milliseconds are dropped.
-        Dim newTimeSpan As New TimeSpan(result.Hour, result.Minute, result.Second)
-
-        Return newTimeSpan
+        Return New TimeSpan(result.Hour, result.Minute, result.Second)
 
     End Function
 End Class
