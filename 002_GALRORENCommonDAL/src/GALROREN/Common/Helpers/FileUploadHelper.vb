@@ -53,7 +53,7 @@ Namespace Global.GALROREN.Common.Helpers
             Dim fileRefID As Integer? = procResult.ReturnValue
 
             ' Upload to blob storage
-            Dim blobStorageHelper As New BlobStorageHelper(5, Nothing)
+            Dim blobStorageHelper As New BlobStorageHelper(DAL.Constants.Enums.RemoteServer.BlobStorage, Nothing)
             Dim blobStorageHelperResult As Structures.JobHelperResult
             ' The subtype is stored by enum name; an ID with no matching member turns into its
             ' number as text, e.g. 999 gives "999".

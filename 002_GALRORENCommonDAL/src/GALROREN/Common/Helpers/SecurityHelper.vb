@@ -670,7 +670,7 @@ Public Class SecurityHelper
         Try
             Using client = New HttpClient()
                 'get the remote server info
-                Dim cacheItem As GALROREN.Common.DAL.Framework.CacheItem = APSV.DataLayer.RemoteServer.Get(3)
+                Dim cacheItem As GALROREN.Common.DAL.Framework.CacheItem = APSV.DataLayer.RemoteServer.Get(DAL.Constants.Enums.RemoteServer.SecurityWebService)
                 If Not cacheItem.Success Then Return New GALROREN.Common.Structures.JobHelperResult(cacheItem.UserErrorMessage)
                 If Not cacheItem.IsSingleRow Then Return New GALROREN.Common.Structures.JobHelperResult(cacheItem.SingleRowUserDataErrorMessage)
                 Dim serverName As String = cacheItem.Data.Rows(0).Field(Of String)(RemoteServer.Fields.SERVERNAME)

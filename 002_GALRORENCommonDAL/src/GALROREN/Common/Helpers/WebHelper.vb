@@ -72,7 +72,7 @@ Namespace Global.GALROREN.Common.Helpers
         Private Shared Function GetBaseAddress() As Structures.JobHelperResult
 
             Try
-                Dim cache = RENNONOR.DataLayer.RemoteServer.Get(4, Nothing)
+                Dim cache = RENNONOR.DataLayer.RemoteServer.Get(DAL.Constants.Enums.RemoteServer.WebSite, Nothing)
                 If Not cache.Success Then
                     Return New Structures.JobHelperResult(cache.ExtendedErrorMessage, Nothing, False, Nothing, Nothing)
                 End If

@@ -20,7 +20,7 @@ Namespace Global.GALROREN.Common.Helpers
 
     Public Shared Function GetRootURL() As Structures.JobHelperResult
       If _rootURL Is Nothing Then
-        Dim result = APSV.DataLayer.RemoteServer.Get(6, Nothing)
+        Dim result = APSV.DataLayer.RemoteServer.Get(DAL.Constants.Enums.RemoteServer.WebService, Nothing)
 
         ' Both early returns leave the cache empty, so the next call queries again.
         If Not result.Success Then Return New Structures.JobHelperResult(result, False, False, Nothing, Nothing)

@@ -24,7 +24,7 @@ Namespace Global.GALROREN.Common.Jobs
 
     Public Sub New(jobExecution As JobExecution)
       MyBase.New(jobExecution)
-      _sftpHelper = New Helpers.SFTPHelper.SFTPHelper(11, False, AddressOf AddInfo)
+      _sftpHelper = New Helpers.SFTPHelper.SFTPHelper(DAL.Constants.Enums.RemoteServer.ConveyorSFTP, False, AddressOf AddInfo)
     End Sub
 
     Public Overrides Function Execute() As JobExecutionResult
@@ -155,7 +155,7 @@ Namespace Global.GALROREN.Common.Jobs
       End If
       Dim sftpFileDownload As SFTPHelperResult = _sftpHelper.DownloadFile(sftpFile, localFile)
       If sftpFileDownload.IsCriticalError Then Return sftpFileDownload
-      Dim fileUpload As FileUploadHelperResult = FileUploadHelper.UploadFile(localFile, 4, consignmentClientID,,, True)
+      Dim fileUpload As FileUploadHelperResult = FileUploadHelper.UploadFile(localFile, DAL.Constants.Enums.FileSubType.CheckInPhoto, consignmentClientID,,, True)
       If fileUpload.IsCriticalError Then Return New JobHelperResult($"{"An error occurred while"} uploading the Blob file:{vbCrLf}{vbCrLf}* {fileUpload.CriticalErrorMessage}")
       Dim result As ProcResult = APSV.DataLayer.AssetCheckInFile.Save(Nothing, assetCheckInID, fileUpload.FileRefID)
       If Not result.Success Then Return New JobHelperResult(result.ExtendedErrorMessage)

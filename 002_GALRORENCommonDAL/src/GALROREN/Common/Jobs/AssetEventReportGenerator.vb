@@ -59,7 +59,7 @@ Namespace Global.GALROREN.Common.Jobs
       Else
         Dim resultFTP As SFTPHelper.Models.SFTPHelperResult
 
-        Dim sftpHelper As New SFTPHelper.SFTPHelper(12)
+        Dim sftpHelper As New SFTPHelper.SFTPHelper(DAL.Constants.Enums.RemoteServer.InvoiceReportsSFTP)
         resultFTP = sftpHelper.UploadFile(result.Information, IO.Path.GetFileName(result.Information))
         sftpHelper.Disconnect()
 
@@ -113,7 +113,7 @@ Namespace Global.GALROREN.Common.Jobs
         End If
 
         ' Send resulting Error Email ...
-        Dim email As New EmailHelper(1) With {
+        Dim email As New EmailHelper(DAL.Constants.Enums.RemoteServer.MainEmail) With {
         .Subject = $"Asset Events Report Generation failed - {APSV.SysDate:dd MMMM yyyy}",
         .Body = $"Asset Events Report Generation failed overnight.{vbCrLf}{config.Data.Rows(0).Field(Of String)(DAL.Silos.Config.Fields.REPORTERROREMAILTEXT)}"
       }

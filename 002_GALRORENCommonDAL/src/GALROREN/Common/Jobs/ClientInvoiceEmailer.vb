@@ -65,7 +65,7 @@ Namespace Global.GALROREN.Common.Jobs
         End If
 
         ' Upload the file ...
-        uploadFileResult = FileUploadHelper.UploadFile(filePath, 11, clientID, filename, fileExt, True)
+        uploadFileResult = FileUploadHelper.UploadFile(filePath, DAL.Constants.Enums.FileSubType.ClientInvoice, clientID, filename, fileExt, True)
 
         ' The file reference is saved for every listed invoice, whether or not it is e-mailed.
         If uploadFileResult.IsCriticalError Then

@@ -92,7 +92,7 @@ Namespace Global.GALROREN.Common.Jobs
             Dim filePath As String = result.Information
 
             ' Upload the file ...
-            uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
+            uploadFileResult = FileUploadHelper.UploadFile(filePath, DAL.Constants.Enums.FileSubType.ClientInvoiceBreakdown, clientID, filename, fileExt, True)
 
             ' The reference is saved only after a successful upload, so no row points at a file
             ' that failed to upload.
@@ -128,7 +128,7 @@ Namespace Global.GALROREN.Common.Jobs
             Dim filePath As String = result.Information
 
             ' Upload the file ...
-            uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
+            uploadFileResult = FileUploadHelper.UploadFile(filePath, DAL.Constants.Enums.FileSubType.ClientInvoiceBreakdown, clientID, filename, fileExt, True)
 
             If uploadFileResult.IsCriticalError Then
               Return JobCriticalErrorResult(uploadFileResult)
@@ -162,7 +162,7 @@ Namespace Global.GALROREN.Common.Jobs
             Dim filePath As String = result.Information
 
             ' Upload the file ...
-            uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
+            uploadFileResult = FileUploadHelper.UploadFile(filePath, DAL.Constants.Enums.FileSubType.ClientInvoiceBreakdown, clientID, filename, fileExt, True)
 
             If uploadFileResult.IsCriticalError Then
               Return JobCriticalErrorResult(uploadFileResult)
@@ -196,7 +196,7 @@ Namespace Global.GALROREN.Common.Jobs
             Dim filePath As String = result.Information
 
             ' Upload the file ...
-            uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
+            uploadFileResult = FileUploadHelper.UploadFile(filePath, DAL.Constants.Enums.FileSubType.ClientInvoiceBreakdown, clientID, filename, fileExt, True)
 
             If uploadFileResult.IsCriticalError Then
               Return JobCriticalErrorResult(uploadFileResult)
@@ -230,7 +230,7 @@ Namespace Global.GALROREN.Common.Jobs
             Dim filePath As String = result.Information
 
             ' Upload the file ...
-            uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
+            uploadFileResult = FileUploadHelper.UploadFile(filePath, DAL.Constants.Enums.FileSubType.ClientInvoiceBreakdown, clientID, filename, fileExt, True)
 
             If uploadFileResult.IsCriticalError Then
               Return JobCriticalErrorResult(uploadFileResult)
@@ -264,7 +264,7 @@ Namespace Global.GALROREN.Common.Jobs
             Dim filePath As String = result.Information
 
             ' Upload the file ...
-            uploadFileResult = FileUploadHelper.UploadFile(filePath, 12, clientID, filename, fileExt, True)
+            uploadFileResult = FileUploadHelper.UploadFile(filePath, DAL.Constants.Enums.FileSubType.ClientInvoiceBreakdown, clientID, filename, fileExt, True)
 
             If uploadFileResult.IsCriticalError Then
               Return JobCriticalErrorResult(uploadFileResult)
@@ -306,7 +306,7 @@ Namespace Global.GALROREN.Common.Jobs
         End If
 
         ' Upload the PDF file ...
-        uploadInvoiceResult = FileUploadHelper.UploadFile(invoiceFilePath, 16, clientID, invoiceFilename, invoiceFileExt, True)
+        uploadInvoiceResult = FileUploadHelper.UploadFile(invoiceFilePath, DAL.Constants.Enums.FileSubType.ClientInvoiceStatement, clientID, invoiceFilename, invoiceFileExt, True)
 
         If uploadInvoiceResult.IsCriticalError Then
           Return JobCriticalErrorResult(uploadInvoiceResult)

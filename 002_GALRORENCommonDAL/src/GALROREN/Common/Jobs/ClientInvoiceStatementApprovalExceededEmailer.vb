@@ -82,7 +82,7 @@ Namespace Global.GALROREN.Common.Jobs
             If Not Config.IsSingleRow Then Return New Structures.JobHelperResult(Config.SingleRowDataErrorMessage, Nothing, False, Nothing, Nothing)
 
             ' Create the Email to be sent
-            Dim Email As New EmailHelper(13, Nothing) With {
+            Dim Email As New EmailHelper(DAL.Constants.Enums.RemoteServer.ClientInvoiceEmail, Nothing) With {
                 .Subject = String.Format("Statement Approval Final Limit Exceeded - {0} - {1:dd MMMM yyyy}", invoiceRef, APSV.SysDate),
                 .Body = Config.Data.Rows(0).Field(Of String)(DAL.Silos.Config.Fields.CLIENTINVOICEAPPROVALEXCEEDEDEMAILTEXT)
             }

@@ -76,42 +76,42 @@ Namespace Global.GALROREN.Common.Jobs
                 ' Invalid ReportTypeID error rather than skipping the row.
                 Select Case ReportTypeID
 
-                    Case 2
+                    Case DAL.Constants.Enums.ReportType.SalesOrderLine_ProcessingSummary
 
                         ' Processing Summary Report
                         CSV = CSVReportHelper.ExportSalesOrderLine_ProcessingSummary(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
-                    Case 3
+                    Case DAL.Constants.Enums.ReportType.SalesOrderLine_CheckedInBreakdown
 
                         ' Checked In Breakdown Report
                         CSV = CSVReportHelper.ExportSalesOrderLine_CheckedInBreakdown(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
-                    Case 8
+                    Case DAL.Constants.Enums.ReportType.SalesOrderLine_StockCageReSortBreakdown
 
                         ' Stock shelf re-sort breakdown report
                         CSV = CSVReportHelper.ExportSalesOrderLine_StockCageReSortBreakdown(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
-                    Case 4
+                    Case DAL.Constants.Enums.ReportType.SalesOrderLine_ProcessingBreakdown
 
                         ' Processing Breakdown Report
                         CSV = CSVReportHelper.ExportSalesOrderLine_ProcessingBreakdown(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
-                    Case 5
+                    Case DAL.Constants.Enums.ReportType.SalesOrderLine_DestructionBreakdown
 
                         ' Destruction Breakdown Report
                         CSV = CSVReportHelper.ExportSalesOrderLine_DestructionBreakdown(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
-                    Case 1
+                    Case DAL.Constants.Enums.ReportType.SalesOrderLine_CheckInPhotoBreakdown
 
                         ' Checked In Photo Breakdown Report
                         CSV = CSVReportHelper.ExportSalesOrderLine_CheckInPhotoBreakdown(consignmentClientID:=ClientID, dateFrom:=StartDate, dateTo:=EndDate)
 
-                    Case 6
+                    Case DAL.Constants.Enums.ReportType.SalesOrderLine_AssetSummary
 
                         ' Asset Summary Report
                         CSV = CSVReportHelper.ExportSalesOrderLine_AssetSummary(consignmentClientID:=ClientID, checkedInDateFrom:=StartDate, checkedInDateTo:=EndDate)
 
-                    Case 7
+                    Case DAL.Constants.Enums.ReportType.SalesOrderLine_AssetBreakdown
 
                         ' Asset Breakdown Report
                         CSV = CSVReportHelper.ExportSalesOrderLine_AssetBreakdown(consignmentClientID:=ClientID, checkedInDateFrom:=StartDate, checkedInDateTo:=EndDate)
@@ -119,22 +119,22 @@ Namespace Global.GALROREN.Common.Jobs
                     ' Types 9 and 10 reuse the asset summary and breakdown exporters with
                     ' positional arguments. The dates sit in the seventh and eighth positions, so
                     ' the order must follow the exporter's parameter list.
-                    Case 9
+                    Case DAL.Constants.Enums.ReportType.SalesOrderLine_AbbreviatedSummary
 
                         ' Stocked Within 72 Hours Report
                         CSV = CSVReportHelper.ExportSalesOrderLine_AssetSummary(ClientID, Nothing, Nothing, Nothing, Nothing, Nothing, StartDate, EndDate, Nothing, Nothing, True, False)
 
-                    Case 10
+                    Case DAL.Constants.Enums.ReportType.SalesOrderLine_AbbreviatedBreakdown
 
                         ' Stocked within 72 hours Summary Report
                         CSV = CSVReportHelper.ExportSalesOrderLine_AssetBreakdown(ClientID, Nothing, Nothing, Nothing, Nothing, Nothing, StartDate, EndDate, Nothing, Nothing, True, False)
 
-                    Case 11
+                    Case DAL.Constants.Enums.ReportType.AssetStorage
 
                         ' Asset Storage Report
                         CSV = CSVReportHelper.ExportAssetStorage(FromDate:=StartDate, ToDate:=EndDate, ConsignmentClientID:=ClientID)
 
-                    Case 12
+                    Case DAL.Constants.Enums.ReportType.AssetStorage_Summary
 
                         ' Asset Storage Summary Report
                         CSV = CSVReportHelper.ExportAssetStorage_Summary(FromDate:=StartDate, ToDate:=EndDate, ConsignmentClientID:=ClientID)
@@ -170,7 +170,7 @@ Namespace Global.GALROREN.Common.Jobs
                         Continue For
                     Else
                         ' We now need to upload the file
-                        UploadResult = FileUploadHelper.UploadFile(ReportCSV, 2, ClientID, DocumentName, deleteSourceFile:=True) ' Removed the .xlsx extension, now just a CSV
+                        UploadResult = FileUploadHelper.UploadFile(ReportCSV, DAL.Constants.Enums.FileSubType.ReportFile, ClientID, DocumentName, deleteSourceFile:=True) ' Removed the .xlsx extension, now just a CSV
                         ' The CSV text is uploaded under DocumentName with no file extension. An
                         ' upload failure ends the job, and every later report stays pending.
                         If UploadResult.IsCriticalError Then Return JobCriticalErrorResult(String.Format("{0} uploading the file:{1}{1}* {2}", "An error occurred while", vbNewLine, UploadResult.CriticalErrorMessage))

@@ -49,7 +49,7 @@ Namespace Global.GALROREN.Common.Jobs
                 If Not LabelReportHelper.SaveAsPDF(fileFullName:=LabelPathAndFilename) Then Return JobCriticalErrorResult(LabelReportHelper.ErrorMessage)
 
                 'Upload The Destruction Certificate
-                Dim FuhResult As FileUploadHelperResult = FileUploadHelper.UploadFile(LabelPathAndFilename, 3, ClientID, LabelFileName, LabelExtension, True)
+                Dim FuhResult As FileUploadHelperResult = FileUploadHelper.UploadFile(LabelPathAndFilename, DAL.Constants.Enums.FileSubType.CertificateFile, ClientID, LabelFileName, LabelExtension, True)
                 If FuhResult.IsCriticalError Then Return JobCriticalErrorResult(FuhResult)
 
                 ' The certificate's file ID is kept here because FuhResult is overwritten by the
@@ -65,7 +65,7 @@ Namespace Global.GALROREN.Common.Jobs
                 If Not AssetsDestroyedReportHelper.SaveAsPDF(fileFullName:=AssetsDestroyedPathAndFilename) Then Return JobCriticalErrorResult(AssetsDestroyedReportHelper.ErrorMessage)
 
                 'Upload The Assets Destroyed Report
-                FuhResult = FileUploadHelper.UploadFile(AssetsDestroyedPathAndFilename, 3, ClientID, AssetsDestroyedFileName, AssetsDestroyedExtension, True)
+                FuhResult = FileUploadHelper.UploadFile(AssetsDestroyedPathAndFilename, DAL.Constants.Enums.FileSubType.CertificateFile, ClientID, AssetsDestroyedFileName, AssetsDestroyedExtension, True)
                 If FuhResult.IsCriticalError Then Return JobCriticalErrorResult(FuhResult)
 
                 Dim AssetsDestroyedFileID As Integer? = FuhResult.FileRefID

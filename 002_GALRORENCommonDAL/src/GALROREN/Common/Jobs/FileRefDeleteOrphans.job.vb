@@ -21,7 +21,7 @@ Public Class FileRef_DeleteOrphans
         Dim cacheItem = APSV.DataLayer.FileRef_OrphanList.Get()
         If (Not cacheItem.Success) Then Return JobCriticalErrorResult(cacheItem)
 
-        Dim blobHelper = New BlobStorageHelper(5, Nothing)
+        Dim blobHelper = New BlobStorageHelper(DAL.Constants.Enums.RemoteServer.BlobStorage, Nothing)
         Dim blobStorageInitResponse = blobHelper.Initialise(AddressOf AddInfo)
         ' A storage initialisation failure aborts the job before any record is deleted.
         If (blobStorageInitResponse.IsCriticalError) Then Return JobCriticalErrorResult(blobStorageInitResponse)

@@ -129,7 +129,7 @@ Namespace Global.GALROREN.Common.Jobs
         Return New JobHelperResult(configCache.SingleRowDataErrorMessage)
       End If
 
-      Dim email As New EmailHelper(9) With {
+      Dim email As New EmailHelper(DAL.Constants.Enums.RemoteServer.ForeignAssetEmail) With {
         .Subject = String.Format("Foreign Assets (Pending) - {0} - {1:dd MMMM yyyy}", consignmentClientName, SysDate),
         .Body = configCache.Data.Rows(0).Field(Of String)(Silos.Config.Fields.FOREIGNASSET_CONSIGNMENTCLIENTEMAILTEXT)}
       email.AddAttachment(attachmentFilePath)

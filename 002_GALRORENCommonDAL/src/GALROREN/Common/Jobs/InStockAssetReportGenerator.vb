@@ -45,7 +45,7 @@ Namespace Global.GALROREN.Common.Jobs
           Return Me.JobCriticalErrorResult(reportResult.CriticalErrorMessage)
         End If
 
-        Dim sftpClient As New SFTPHelper.SFTPHelper(12, False)
+        Dim sftpClient As New SFTPHelper.SFTPHelper(DAL.Constants.Enums.RemoteServer.InvoiceReportsSFTP, False)
         ' The remote file takes the same name as the local file.
         Dim uploadResult As SFTPHelper.Models.SFTPHelperResult = sftpClient.UploadFile(reportResult.Information, Path.GetFileName(reportResult.Information), True)
 
@@ -90,7 +90,7 @@ Namespace Global.GALROREN.Common.Jobs
         Return New JobHelperResult(String.Format("{0} Sending the In Stock Asset Report Error Email {1}{2} No In Stock Asset Report Error Email address set", "An error occurred while", vbNewLine, vbNewLine))
       End If
 
-      Dim email As New EmailHelper(1) With {.Subject = String.Format("In Stock Asset Report Generation failed - {0:dd MMMM yyyy}", SysDate), .Body = String.Format("In Stock Asset Report Generation failed overnight{0}{1}", vbNewLine, configCache.Data.Rows(0).Field(Of String)(Silos.Config.Fields.REPORTERROREMAILTEXT))}
+      Dim email As New EmailHelper(DAL.Constants.Enums.RemoteServer.MainEmail) With {.Subject = String.Format("In Stock Asset Report Generation failed - {0:dd MMMM yyyy}", SysDate), .Body = String.Format("In Stock Asset Report Generation failed overnight{0}{1}", vbNewLine, configCache.Data.Rows(0).Field(Of String)(Silos.Config.Fields.REPORTERROREMAILTEXT))}
       email.AddRecipient(configCache.Data.Rows(0).Field(Of String)(Silos.Config.Fields.INSTOCKASSETREPORTERROREMAILADDRESS))
 
       Return email.Send()

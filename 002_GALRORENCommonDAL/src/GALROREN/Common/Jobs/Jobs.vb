@@ -170,7 +170,7 @@ Namespace Global.GALROREN.Common.Jobs
                 emailBody.AppendLine(_azureLevelText)
             End If
 
-            Dim emailHelper = New EmailHelper(1) With {
+            Dim emailHelper = New EmailHelper(DAL.Constants.Enums.RemoteServer.MainEmail) With {
                 .Subject = _timeoutAlertFullText,
                 .Body = emailBody.ToString
              }
@@ -194,7 +194,7 @@ Namespace Global.GALROREN.Common.Jobs
                 emailBody.AppendLine($"<p><b><font size=""3"" color=""{htmlColour}"">{_azureLevelText}</font></b></p>")
             End If
 
-            Dim emailHelper = New EmailHelper(1) With {
+            Dim emailHelper = New EmailHelper(DAL.Constants.Enums.RemoteServer.MainEmail) With {
                 .Subject = _timeoutAlertFullText,
                 .Body = emailBody.ToString
              }
@@ -267,7 +267,7 @@ Namespace Global.GALROREN.Common.Jobs
             AddInfo(emailSubject, writeToConsole:=True)
             AddInfo(emailBody, writeToConsole:=True)
 
-            Dim emailHelper = New EmailHelper(1) With {
+            Dim emailHelper = New EmailHelper(DAL.Constants.Enums.RemoteServer.MainEmail) With {
                 .Subject = emailSubject,
                 .Body = $"{emailSubject}{vbNewLine}{vbNewLine}{emailBody}"
                 }

@@ -144,7 +144,7 @@ Namespace Global.GALROREN.Common.Jobs
 
       ' The subject uses the same system date and format as the attachment file name, so the two
       ' match.
-      emailHelper = New EmailHelper(10) With {
+      emailHelper = New EmailHelper(DAL.Constants.Enums.RemoteServer.RepatAssetEmail) With {
         .Subject = $"Asset Repatriation (Industry List) - {APSV.SysDate:dd MMMM yyyy}",
         .Body = configCacheItem.Data.Rows(0).Field(Of String)(Config.Fields.REPATRIATION_UNKNOWNOWNERNOTIFICATIONEMAILTEXT)
       }

@@ -137,7 +137,7 @@ Namespace Global.GALROREN.Common.Jobs
 
       ' The body uses the owner notification text, which is a different config field from the
       ' industry list email.
-      emailHelper = New EmailHelper(10) With {
+      emailHelper = New EmailHelper(DAL.Constants.Enums.RemoteServer.RepatAssetEmail) With {
         .Subject = $"Asset Repatriation - {suggestedOwnerClientName} - {APSV.SysDate:dd MMMM yyyy}",
         .Body = configCacheItem.Data.Rows(0).Field(Of String)(Config.Fields.REPATRIATION_OWNERNOTIFICATIONEMAILTEXT)
       }

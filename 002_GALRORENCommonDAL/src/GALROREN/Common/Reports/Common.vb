@@ -77,7 +77,7 @@ Namespace Global.GALROREN.Common.Reports
         Throw New CacheItemException(fileRefCacheItem, isSingleRowDataError:=True)
       End If
       Dim blobStorageHelper As BlobStorageHelper =
-            New BlobStorageHelper(5)
+            New BlobStorageHelper(DAL.Constants.Enums.RemoteServer.BlobStorage)
       Dim downloadMemoryStreamResult = blobStorageHelper.DownloadMemoryStream(fileRefCacheItem.Data.Rows(0).Field(Of String)(DAL.Silos.FileRef.Fields.FILESTORAGENAME))
       ' Only a critical error stops here. For any other status, Item2 is returned as it is.
       If downloadMemoryStreamResult.Item1.IsCriticalError Then
