@@ -80,7 +80,7 @@ Namespace Silos
 
                         dbCommand.Connection = dbConnection.Conn
                         dbCommand.CommandType = CommandType.StoredProcedure
-                        dbCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20679)
+                        dbCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStockLocation_AssignDispatchPalletDispatchLoadID)
 
                         dbCommand.CommandText = thisProcResult.ProcName
                         dbCommand.Parameters.AddRange(colParms.ToArray)
@@ -218,9 +218,9 @@ Public Class API
             If result.MasterData Is Nothing Then
                 'set parameters
                 result.CacheItemID = Date.Now.Ticks
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20807)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20807)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(20807)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeAsset)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeAsset)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeAsset)
 
                 'fetch database data
                 Dim conn As New Framework.Connection
@@ -415,7 +415,7 @@ Public Class API
                     {
                             .Connection = conn.Conn,
                             .CommandType = CommandType.StoredProcedure,
-                            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20789),
+                            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveStocktakeAsset),
                             .CommandText = result.ProcName
                     }
                 comm.Parameters.AddRange(params.ToArray)

@@ -78,9 +78,9 @@ Namespace Silos.Address
 
 					' Ticks double as the cache key. CacheExists depends on them being distinct.
 					details.CacheItemID = Date.Now.Ticks
-					details.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16146)
-					details.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16146)
-					details.MaxRows = APSV.DataLayer.GetMaxRows(16146)
+					details.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAddress)
+					details.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAddress)
+					details.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAddress)
 
 					Dim connection As New Framework.Connection
 					Dim command As SqlCommand
@@ -197,7 +197,7 @@ Namespace Silos.Address
 
 					command = New SqlCommand With {.Connection = connection.Conn,
 		                                           .CommandType = CommandType.StoredProcedure,
-		                                           .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16157),
+		                                           .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveAddress),
 		                                           .CommandText = procResult.ProcName}
 					command.Parameters.AddRange(parameters.ToArray)
 
@@ -275,7 +275,7 @@ Namespace Silos.Address
 
 					command = New SqlCommand With {.Connection = connection.Conn,
 		                                           .CommandType = CommandType.StoredProcedure,
-		                                           .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16151),
+		                                           .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteAddress),
 		                                           .CommandText = procResult.ProcName}
 					command.Parameters.AddRange(parameters.ToArray)
 

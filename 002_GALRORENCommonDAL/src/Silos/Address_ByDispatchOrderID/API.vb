@@ -79,9 +79,9 @@ Namespace Silos.Address_ByDispatchOrderID
         ' load is needed.
         If result.MasterData Is Nothing Then
           result.CacheItemID = Date.Now.Ticks
-          result.QueryTimeout = DataLayer.GetQueryTimeout(17724)
-          result.CacheExpiryMins = DataLayer.GetCacheExpiryMins(17724)
-          result.MaxRows = DataLayer.GetMaxRows(17724)
+          result.QueryTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAddress_ByDispatchOrderID)
+          result.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAddress_ByDispatchOrderID)
+          result.MaxRows = DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAddress_ByDispatchOrderID)
           Dim conn As New Connection
           Dim comm As SqlCommand
           Dim adp As New SqlDataAdapter

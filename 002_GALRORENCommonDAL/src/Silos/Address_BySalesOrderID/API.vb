@@ -76,9 +76,9 @@ Namespace Silos.Address_BySalesOrderID
         ' load is needed.
         If result.MasterData Is Nothing Then
           result.CacheItemID = Date.Now.Ticks
-          result.QueryTimeout = DataLayer.GetQueryTimeout(20262)
-          result.CacheExpiryMins = DataLayer.GetCacheExpiryMins(20262)
-          result.MaxRows = DataLayer.GetMaxRows(20262)
+          result.QueryTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAddress_BySalesOrderID)
+          result.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAddress_BySalesOrderID)
+          result.MaxRows = DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAddress_BySalesOrderID)
           Dim conn As New Connection
           Dim comm As SqlCommand
           Dim adp As New SqlDataAdapter

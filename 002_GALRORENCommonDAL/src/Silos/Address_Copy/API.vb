@@ -70,7 +70,7 @@ Namespace Silos.Address_Copy
 
           comm.Connection = conn.Conn
           comm.CommandType = CommandType.StoredProcedure
-          comm.CommandTimeout = DataLayer.GetQueryTimeout(20259)
+          comm.CommandTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAddress_Copy)
           comm.CommandText = result.ProcName
           comm.Parameters.AddRange(params.ToArray)
           ' InfoMessage carries PRINT output and low-severity messages. It is attached before

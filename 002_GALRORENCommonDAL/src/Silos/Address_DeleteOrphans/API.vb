@@ -83,7 +83,7 @@ Namespace Silos.Address_DeleteOrphans
                         .CommandType = CommandType.StoredProcedure
                         ' The value is in seconds, where 0 means no limit. The same key 17727 is
                         ' passed to DBWebCacheExpiry.Save below.
-                        .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Common.Helpers.APSV.DataLayer.GetQueryTimeout(17727)) 'function defined by the "callingprocesskey" (recipient id, alert id etc.) to help troubleshoot which areas are the worst/slowest and require optimising
+                        .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAddress_DeleteOrphans)) 'function defined by the "callingprocesskey" (recipient id, alert id etc.) to help troubleshoot which areas are the worst/slowest and require optimising
                         .CommandText = result.ProcName
                         .Parameters.AddRange(sqlParameters.ToArray)
                     End With

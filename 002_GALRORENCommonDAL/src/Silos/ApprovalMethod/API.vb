@@ -90,9 +90,9 @@ Public Class API
                 ' Ticks count 100-nanosecond steps, so two fetches in the same instant can share
                 ' an id.
                 item.CacheItemID = Date.Now.Ticks
-                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22408)
-                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22408)
-                item.MaxRows = APSV.DataLayer.GetMaxRows(22408)
+                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetApprovalMethod)
+                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetApprovalMethod)
+                item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetApprovalMethod)
                 Dim dbConn As New Connection
                 Dim dbComm As SqlCommand
                 Dim dbAdapt As New SqlDataAdapter

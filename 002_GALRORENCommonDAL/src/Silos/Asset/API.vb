@@ -81,11 +81,11 @@ Namespace Silos.Asset
           result.CacheItemID = DateTime.Now.Ticks
 
           ' Establish the execution parameters
-          result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16155)
+          result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset)
           ' The same key sets the timeout, expiry and row limit, so all three stay in step for
           ' this procedure.
-          result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16155)
-          result.MaxRows = APSV.DataLayer.GetMaxRows(16155)
+          result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset)
+          result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset)
 
           ' Execute the query
           Dim connection As New Connection()
@@ -223,7 +223,7 @@ Namespace Silos.Asset
             {
               .Connection = connection.Conn,
               .CommandType = CommandType.StoredProcedure,
-              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16158),
+              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveAsset),
               .CommandText = result.ProcName
             }
 
@@ -298,7 +298,7 @@ Namespace Silos.Asset
             {
               .Connection = connection.Conn,
               .CommandType = CommandType.StoredProcedure,
-              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16152),
+              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteAsset),
               .CommandText = result.ProcName
             }
 

@@ -97,9 +97,9 @@ Namespace Silos.AssetCheckIn
                     c.CacheItemID = Date.Now.Ticks
                     ' The same key sets the timeout, cache expiry and row cap, so all three stay
                     ' together for this query.
-                    c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19815)
-                    c.CacheExpiryMins = New Integer?(APSV.DataLayer.GetCacheExpiryMins(19815))
-                    c.MaxRows = APSV.DataLayer.GetMaxRows(19815)
+                    c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetCheckIn)
+                    c.CacheExpiryMins = New Integer?(APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetCheckIn))
+                    c.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetCheckIn)
 
                     Dim cn As New Framework.Connection
                     Dim cmd As Microsoft.Data.SqlClient.SqlCommand
@@ -266,7 +266,7 @@ Namespace Silos.AssetCheckIn
                     cmd = New Microsoft.Data.SqlClient.SqlCommand()
                     cmd.Connection = cn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19817)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveAssetCheckIn)
                     cmd.CommandText = pr.ProcName
                     cmd.Parameters.AddRange(parameters.ToArray)
 

@@ -73,7 +73,7 @@ Namespace Silos.AssetCheckInFile
                     cmd = New Microsoft.Data.SqlClient.SqlCommand()
                     cmd.Connection = cn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19819)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveAssetCheckInFile)
                     cmd.CommandText = pr.ProcName
                     cmd.Parameters.AddRange(parameters.ToArray)
 

@@ -99,9 +99,9 @@ Namespace Silos.AssetCheckIn_ByUniqueIdentifier
                     returnCacheItem.CacheItemID = Date.Now.Ticks
 
                     ' Load meta data for searches
-                    returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19820)
-                    returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19820)
-                    returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19820)
+                    returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetCheckIn_ByUniqueIdentifier)
+                    returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetCheckIn_ByUniqueIdentifier)
+                    returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetCheckIn_ByUniqueIdentifier)
 
                     ' Create a new connection and dataadapter
                     Dim conn As New Framework.Connection

@@ -95,7 +95,7 @@ Namespace Silos.AssetCheckIn_Complete
                         cmd.CommandType = CommandType.StoredProcedure
                         ' The timeout is read per call from the AssetCheckIn_Complete silo
                         ' settings.
-                        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19942)
+                        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessAssetCheckIn_Complete)
                         cmd.CommandText = procResult.ProcName
 
                         cmd.Parameters.AddRange(SQLParameters.ToArray)

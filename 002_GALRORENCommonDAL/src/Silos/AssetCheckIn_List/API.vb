@@ -131,11 +131,11 @@ Namespace Silos.AssetCheckIn_List
                     returnCacheItem.CacheItemID = Date.Now.Ticks
 
                     ' Load meta data for searches
-                    returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19831)
-                    returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19831)
+                    returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetCheckIn_List)
+                    returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetCheckIn_List)
                     ' These settings are read once, when the item is loaded, and stay with the
                     ' cached item.
-                    returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19831)
+                    returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetCheckIn_List)
 
                     ' Create a new connection and data adapter
                     Dim conn As New Framework.Connection

@@ -67,9 +67,9 @@ Namespace Silos.AssetEvent
                     ' share an ID.
                     newItem.CacheItemID = Date.Now.Ticks
                     ' All three settings are read with the same key.
-                    newItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22564)
-                    newItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22564)
-                    newItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22564)
+                    newItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetEvent)
+                    newItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetEvent)
+                    newItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetEvent)
                     Dim dataLayer As New DAL.Framework.Connection
                     Dim sqlAdapter As New SqlClient.SqlDataAdapter
                     Dim sqlTable As New DataTable

@@ -67,7 +67,7 @@ Public Class API
                     With sqlComm
                         .CommandType = CommandType.StoredProcedure
                         ' A caller-supplied timeout takes precedence over the configured one.
-                        .CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(22563))
+                        .CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAssetEvent_Refresh))
                         .CommandText = ProcRet.ProcName
                         .Parameters.AddRange(sqlParams.ToArray)
                         ' Attached just before execution so messages the procedure raises while

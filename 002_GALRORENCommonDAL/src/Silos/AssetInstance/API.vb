@@ -84,9 +84,9 @@ Public Class API
                 With Response
                     ' Current ticks serve as the ID that CacheExists looks up.
                     .CacheItemID = Date.Now.Ticks
-                    .QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21948)
-                    .CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(21948)
-                    .MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(21948)
+                    .QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetInstance)
+                    .CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetInstance)
+                    .MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetInstance)
                 End With
 
                 With New Connection
@@ -208,7 +208,7 @@ Public Class API
                     End If
 
                     sqlComm = New SqlClient.SqlCommand With {.CommandType = CommandType.StoredProcedure,
-                                                             .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21932),
+                                                             .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteAssetInstance),
                                                              .CommandText = ProcRet.ProcName
                                                             }
                     sqlComm.Connection = .Conn

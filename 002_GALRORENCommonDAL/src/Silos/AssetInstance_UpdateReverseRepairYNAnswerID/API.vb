@@ -70,7 +70,7 @@ Namespace Silos.AssetInstance_UpdateReverseRepairYNAnswerID
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
                     ' The same ID is used for the timeout lookup and the cache expiry save below.
-                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21949)
+                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAssetInstance_UpdateReverseRepairYNAnswerID)
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(params.ToArray)
 

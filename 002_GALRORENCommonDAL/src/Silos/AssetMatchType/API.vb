@@ -69,9 +69,9 @@ Public Class API
             ' No valid cachedItem
             If cacheItem.MasterData Is Nothing Then
                 cacheItem.CacheItemID = Date.Now.Ticks
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16134)
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16134)
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16134)
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetMatchType)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetMatchType)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetMatchType)
 
                 Dim conn As New Connection
                 Dim cmd As SqlCommand = Nothing

@@ -180,11 +180,11 @@ SetProperties:
                     ''#### We have a new cache item so lets set the CacheItemID
                     MyCache.CacheItemID = DateTime.Now.Ticks()
                     ''#### Set the QueryTimeout parameter
-                    MyCache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16178)
+                    MyCache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetModel)
                     ''#### Set the cache expiry parameter 
-                    MyCache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16178)
+                    MyCache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetModel)
                     ''#### Set the MaxRows parameter 
-                    MyCache.MaxRows = APSV.DataLayer.GetMaxRows(16178)
+                    MyCache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetModel)
 
                     ''#### Calling Db
                     Dim DBConnection As New Connection
@@ -366,7 +366,7 @@ SetProperties:
                         .Connection = DBConnection.Conn
                         .CommandType = CommandType.StoredProcedure
                         ' This is the same key that is passed to DBWebCacheExpiry.Save below.
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16183)
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveAssetModel)
                         .CommandText = MyResult.ProcName
                         .Parameters.AddRange(sqlinParams.ToArray)
                         .ExecuteNonQuery()
@@ -466,7 +466,7 @@ SetProperties:
                     With sqlCmd
                         .Connection = DBConnection.Conn
                         .CommandType = CommandType.StoredProcedure
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16172)
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteAssetModel)
                         .CommandText = MyResult.ProcName
                         .Parameters.AddRange(sqlinParams.ToArray)
                         ' No output is read, so success here only means the procedure ran without

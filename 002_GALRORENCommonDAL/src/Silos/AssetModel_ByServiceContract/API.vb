@@ -68,9 +68,9 @@ Public Class API
                 ' The tick count becomes the cache ID. The same key is passed to all three
                 ' settings lookups.
                 cacheRequest.CacheItemID = DateTime.Now.Ticks
-                cacheRequest.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20040)
-                cacheRequest.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20040)
-                cacheRequest.MaxRows = APSV.DataLayer.GetMaxRows(20040)
+                cacheRequest.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetModel_ByServiceContract)
+                cacheRequest.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetModel_ByServiceContract)
+                cacheRequest.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetModel_ByServiceContract)
 
                 Dim dalConn As New Connection
                 Dim dalCmd As SqlCommand

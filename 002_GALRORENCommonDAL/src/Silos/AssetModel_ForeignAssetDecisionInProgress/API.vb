@@ -68,9 +68,9 @@ Namespace Silos.AssetModel_ForeignAssetDecisionInProgress
                     If IsNothing(cacheitemToUse.MasterData) Then
                         ' The load time in ticks becomes the id that CacheExists looks up.
                         .CacheItemID = DateTime.Now.Ticks
-                        .QueryTimeout = APSV.DataLayer.GetQueryTimeout(20422)
-                        .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20422)
-                        .MaxRows = APSV.DataLayer.GetMaxRows(20422)
+                        .QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetModel_ForeignAssetDecisionInProgress)
+                        .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetModel_ForeignAssetDecisionInProgress)
+                        .MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetModel_ForeignAssetDecisionInProgress)
                         Dim connection As New DAL.Framework.Connection()
                         Dim command As SqlClient.SqlCommand
                         Dim da As New SqlClient.SqlDataAdapter, dt As New DataTable

@@ -73,9 +73,9 @@ Namespace Silos.AssetModel_InclAllModels
                     If IsNothing(cacheitemToUse.MasterData) Then
                         ' The load time in ticks becomes the id that CacheExists looks up.
                         .CacheItemID = DateTime.Now.Ticks
-                        .QueryTimeout = APSV.DataLayer.GetQueryTimeout(20604)
-                        .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20604)
-                        .MaxRows = APSV.DataLayer.GetMaxRows(20604)
+                        .QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetModel_InclAllModels)
+                        .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetModel_InclAllModels)
+                        .MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetModel_InclAllModels)
                         Dim connection As New DAL.Framework.Connection()
                         Dim command As SqlClient.SqlCommand
                         Dim da As New SqlClient.SqlDataAdapter, dt As New DataTable

@@ -100,9 +100,9 @@ Namespace Silos.AssetModel_InclUnknown
 				If newCacheItem.MasterData Is Nothing Then
 					' Ticks of the load time become the entry's id.
 					newCacheItem.CacheItemID = Date.Now.Ticks
-					newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20100)
-					newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20100)
-					newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20100)
+					newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetModel_InclUnknown)
+					newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetModel_InclUnknown)
+					newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetModel_InclUnknown)
 
 					Dim connection As New Framework.Connection
 					Dim cmd As SqlClient.SqlCommand

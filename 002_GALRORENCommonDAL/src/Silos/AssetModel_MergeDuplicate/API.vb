@@ -53,7 +53,7 @@ Namespace Silos.AssetModel_MergeDuplicate
                     If Not connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(connection.ConnectionError)
                     cmd.Connection = connection.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-					cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19334)
+					cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAssetModel_MergeDuplicate)
 					cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(params.ToArray)
 

@@ -87,9 +87,9 @@ Public Class API
                 ' The tick count at build time becomes the id that CacheExists looks up.
                 cacheItemMatch.CacheItemID = Date.Now.Ticks
 
-                cacheItemMatch.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20423)
-                cacheItemMatch.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20423)
-                cacheItemMatch.MaxRows = APSV.DataLayer.GetMaxRows(20423)
+                cacheItemMatch.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetModel_RepatAssetDecisionInProgress)
+                cacheItemMatch.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetModel_RepatAssetDecisionInProgress)
+                cacheItemMatch.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetModel_RepatAssetDecisionInProgress)
                 'cache not found in memory so we need to build it
 
                 Dim DBConn As New Connection

@@ -87,9 +87,9 @@ Public Class API
                 ' The tick count at build time becomes the id that CacheExists looks up.
                 cacheItemMatch.CacheItemID = Date.Now.Ticks
 
-                cacheItemMatch.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16195)
-                cacheItemMatch.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16195)
-                cacheItemMatch.MaxRows = APSV.DataLayer.GetMaxRows(16195)
+                cacheItemMatch.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetModel_SimpleList)
+                cacheItemMatch.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetModel_SimpleList)
+                cacheItemMatch.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetModel_SimpleList)
                 'cache not found in memory so we need to build it
 
                 Dim DBConn As New Connection

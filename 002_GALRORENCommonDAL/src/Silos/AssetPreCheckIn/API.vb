@@ -85,9 +85,9 @@ Namespace Silos.AssetPreCheckIn
                     p.CacheItemID = DateTime.Now.Ticks
                     ' Timeout, expiry and row limit are read on every miss, so changed settings
                     ' apply to the next load without a restart.
-                    p.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21980)
-                    p.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21980)
-                    p.MaxRows = APSV.DataLayer.GetMaxRows(21980)
+                    p.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetAssetPreCheckIn)
+                    p.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetAssetPreCheckIn)
+                    p.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetAssetPreCheckIn)
 
                     Dim conn As New Connection
                     Dim cmd As SqlCommand
@@ -220,7 +220,7 @@ Namespace Silos.AssetPreCheckIn
                     cmd = New SqlCommand With {
                         .Connection = conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21982),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveAssetPreCheckIn),
                         .CommandText = procResult.ProcName
                     }
                     cmd.Parameters.AddRange(params.ToArray)
@@ -298,7 +298,7 @@ Namespace Silos.AssetPreCheckIn
                     cmd = New SqlCommand With {
                         .Connection = conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21978),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteAssetPreCheckIn),
                         .CommandText = procResult.ProcName
                     }
                     cmd.Parameters.AddRange(params.ToArray)

@@ -68,9 +68,9 @@ Public Class API
             If (item.MasterData Is Nothing) Then
                 ' Tick count of the load time serves as the cache entry id.
                 item.CacheItemID = Date.Now.Ticks
-                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21981)
-                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21981)
-                item.MaxRows = APSV.DataLayer.GetMaxRows(21981)
+                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetAssetPreCheckInItem)
+                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetAssetPreCheckInItem)
+                item.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetAssetPreCheckInItem)
 
                 Dim oConnection As New Connection()
                 Dim oCommand As SqlCommand
@@ -185,7 +185,7 @@ Public Class API
                 oCommand = New SqlCommand
                 oCommand.Connection = oConnection.Conn
                 oCommand.CommandType = CommandType.StoredProcedure
-                oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21983)
+                oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveAssetPreCheckInItem)
                 oCommand.CommandText = item.ProcName
 
                 'Add parameters
@@ -263,7 +263,7 @@ Public Class API
                 oCommand = New SqlCommand
                 oCommand.Connection = oConnection.Conn
                 oCommand.CommandType = CommandType.StoredProcedure
-                oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21979)
+                oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteAssetPreCheckInItem)
                 oCommand.CommandText = item.ProcName
 
                 'Add parameters

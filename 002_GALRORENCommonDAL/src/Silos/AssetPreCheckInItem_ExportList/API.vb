@@ -112,9 +112,9 @@ Then
 				If thisCacheItem.MasterData Is Nothing Then
 
 					thisCacheItem.CacheItemID = Date.Now.Ticks
-					thisCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22514)
-					thisCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22514)
-					thisCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22514)
+					thisCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_ExportList)
+					thisCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_ExportList)
+					thisCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_ExportList)
 					Dim thisConn As New Framework.Connection
 					Dim thisCmd As SqlCommand
 					Dim thisDA As New SqlDataAdapter

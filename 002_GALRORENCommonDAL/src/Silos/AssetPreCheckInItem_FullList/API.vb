@@ -138,9 +138,9 @@ FILTER:
                     masterCacheItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row limit are read on each load, so a new entry picks up
                     ' the current settings.
-                    masterCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22511)
-                    masterCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22511)
-                    masterCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22511)
+                    masterCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_FullList)
+                    masterCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_FullList)
+                    masterCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_FullList)
 
                     Dim cn As Connection = New Connection()
                     Dim cmd As SqlCommand

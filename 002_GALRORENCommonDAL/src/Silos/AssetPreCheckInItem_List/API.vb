@@ -77,9 +77,9 @@ Namespace Silos.AssetPreCheckInItem_List
                 ' count.
                 If result.MasterData Is Nothing Then
                     result.CacheItemID = DateTime.Now.Ticks
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21986)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21986)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(21986)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_List)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_List)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_List)
                     Dim conn As New Connection
                     Dim cmd As SqlCommand
                     Dim adapter As New SqlDataAdapter

@@ -93,9 +93,9 @@ Namespace Silos.AssetPreCheckInItem_Search
                 ' count.
                 If result.MasterData Is Nothing Then
                     result.CacheItemID = DateTime.Now.Ticks
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22528)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22528)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(22528)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_Search)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_Search)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_Search)
                     Dim conn As New Connection
                     Dim cmd As SqlCommand
                     Dim adapter As New SqlDataAdapter

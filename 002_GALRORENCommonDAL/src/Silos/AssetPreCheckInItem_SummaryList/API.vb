@@ -78,9 +78,9 @@ Public Class API
         ' call db
         Item.CacheItemID = Date.Now.Ticks
         ' The same key, 22512, selects the timeout, expiry and row limit for this list.
-        Item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22512)
-        Item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22512)
-        Item.MaxRows = APSV.DataLayer.GetMaxRows(22512)
+        Item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_SummaryList)
+        Item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_SummaryList)
+        Item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetPreCheckInItem_SummaryList)
 
         Dim DBConn As New Connection
         Dim da As New SqlDataAdapter

@@ -64,9 +64,9 @@ Public Class API
         ' call db
         Item.CacheItemID = Date.Now.Ticks
         ' The same key, 22513, selects the timeout, expiry and row limit for this list.
-        Item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22513)
-        Item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22513)
-        Item.MaxRows = APSV.DataLayer.GetMaxRows(22513)
+        Item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetPreCheckInStatus)
+        Item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetPreCheckInStatus)
+        Item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetPreCheckInStatus)
 
         Dim DBConn As New Connection
         Dim da As New SqlDataAdapter

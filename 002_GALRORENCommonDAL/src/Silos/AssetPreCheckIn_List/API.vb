@@ -72,9 +72,9 @@ Namespace Silos.AssetPreCheckIn_List
                 ' MasterData is set.
                 If p.MasterData Is Nothing Then
                     p.CacheItemID = DateTime.Now.Ticks
-                    p.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21985)
-                    p.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21985)
-                    p.MaxRows = APSV.DataLayer.GetMaxRows(21985)
+                    p.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetPreCheckIn_List)
+                    p.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetPreCheckIn_List)
+                    p.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetPreCheckIn_List)
 
                     Dim conn As New Connection
                     Dim cmd As SqlCommand

@@ -73,9 +73,9 @@ Namespace Silos.AssetServiceFile
 
           ' Cache miss: timeout, expiry and row limit are read fresh for each load.
           cacheData.CacheItemID = Date.Now.Ticks
-          cacheData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16209)
-          cacheData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16209)
-          cacheData.MaxRows = APSV.DataLayer.GetMaxRows(16209)
+          cacheData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetAssetServiceFile)
+          cacheData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetAssetServiceFile)
+          cacheData.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetAssetServiceFile)
 
           Dim conn As New Connection
           Dim cmd As SqlCommand
@@ -187,7 +187,7 @@ Namespace Silos.AssetServiceFile
           cmd = New SqlCommand With {
             .Connection = conn.Conn,
             .CommandType = SDD.CommandType.StoredProcedure,
-            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16210),
+            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveAssetServiceFile),
             .CommandText = result.ProcName
           }
 
@@ -258,7 +258,7 @@ Namespace Silos.AssetServiceFile
         Dim cmd As New SqlCommand With {
           .Connection = conn.Conn,
           .CommandType = SDD.CommandType.StoredProcedure,
-          .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16208),
+          .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteAssetServiceFile),
           .CommandText = result.ProcName
         }
 

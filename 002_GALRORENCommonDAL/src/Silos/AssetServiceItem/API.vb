@@ -59,9 +59,9 @@ Namespace Silos.AssetServiceItem
                 If CurrentProcedure.MasterData Is Nothing Then
                     '*** If we get to here then get from database here! ***
                     CurrentProcedure.CacheItemID = DateTime.Now.Ticks
-                    CurrentProcedure.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16179)
-                    CurrentProcedure.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16179)
-                    CurrentProcedure.MaxRows = APSV.DataLayer.GetMaxRows(16179)
+                    CurrentProcedure.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetServiceItem)
+                    CurrentProcedure.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetServiceItem)
+                    CurrentProcedure.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetServiceItem)
                     Dim connection As New Framework.Connection
                     Dim command As SqlCommand
                     Dim tempAdapter As New SqlDataAdapter()
@@ -166,7 +166,7 @@ Optional ClientID As System.Nullable(Of Int32) = Nothing
                 Try
                     Dim isOpen = connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password)
                     If Not isOpen Then Throw New Exception(connection.ConnectionError)
-                    command = New SqlCommand With {.Connection = connection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16184), .CommandText = procResult.ProcName}
+                    command = New SqlCommand With {.Connection = connection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveAssetServiceItem), .CommandText = procResult.ProcName}
                     command.Parameters.AddRange(Parameters.ToArray())
                     command.ExecuteNonQuery()
                     ' The value is read back by its @-prefixed name. A null id from the procedure

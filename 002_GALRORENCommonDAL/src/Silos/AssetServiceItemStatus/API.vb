@@ -54,9 +54,9 @@ Namespace Silos.AssetServiceItemStatus
                 If CurrentProcedure.MasterData Is Nothing Then
                     '*** If we get to here then get from database here! ***
                     CurrentProcedure.CacheItemID = DateTime.Now.Ticks
-                    CurrentProcedure.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19308)
-                    CurrentProcedure.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19308)
-                    CurrentProcedure.MaxRows = APSV.DataLayer.GetMaxRows(19308)
+                    CurrentProcedure.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetServiceItemStatus)
+                    CurrentProcedure.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetServiceItemStatus)
+                    CurrentProcedure.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetServiceItemStatus)
                     Dim connection As New Framework.Connection
                     Dim command As SqlCommand
                     Dim tempAdapter As New SqlDataAdapter()

@@ -75,9 +75,9 @@ Public Class API
                 ' The current ticks value becomes the ID that CacheExists looks up.
                 newCacheItem.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row cap all come from setting 19923.
-                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19923)
-                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19923)
-                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19923)
+                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetServiceItem_CodeAndFailureExport)
+                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetServiceItem_CodeAndFailureExport)
+                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetServiceItem_CodeAndFailureExport)
                 Dim conn As New Connection
                 Dim cmd As SqlClient.SqlCommand
                 Dim da As New SqlClient.SqlDataAdapter

@@ -122,9 +122,9 @@ Namespace Silos.AssetServiceItem_CodeAndFailureList
 
                     ' The ID comes from the clock, so two loads within the same tick share an ID.
                     ci.CacheItemID = Date.Now.Ticks
-                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19924)
-                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19924)
-                    ci.MaxRows = APSV.DataLayer.GetMaxRows(19924)
+                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetServiceItem_CodeAndFailureList)
+                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetServiceItem_CodeAndFailureList)
+                    ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetServiceItem_CodeAndFailureList)
 
                     Dim conn As New Connection
                     Dim sc As SqlCommand

@@ -65,7 +65,7 @@ Namespace Silos.AssetServiceItem_CodeAndFailureRefresh
                     cmd.CommandType = CommandType.StoredProcedure
                     ' A supplied timeout wins. Otherwise the data layer's configured timeout is
                     ' used.
-                    cmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(19926))
+                    cmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessAssetServiceItem_CodeAndFailureRefresh))
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(Parameters.ToArray)
 

@@ -85,11 +85,11 @@ Namespace Silos.AssetServiceItem_List
                     ' The cache id comes from the clock, so two entries created in the same tick
                     ' share an id.
                     candidate.CacheItemID = Date.Now.Ticks
-                    candidate.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16163)
-                    candidate.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16163)
+                    candidate.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetServiceItem_List)
+                    candidate.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetServiceItem_List)
                     ' Timeout, expiry and row limit are all read with the same key. A MaxRows of
                     ' Nothing means no limit.
-                    candidate.MaxRows = APSV.DataLayer.GetMaxRows(16163)
+                    candidate.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetServiceItem_List)
 
                     Dim sqlConn As New Connection
                     Dim sqlCmd As SqlCommand

@@ -68,7 +68,7 @@ Namespace Silos.AssetServiceItem_Refresh
                     sqlCmd.Connection = sqlConn.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
                     ' The same key is used for the web cache expiry save below.
-                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18718)
+                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAssetServiceItem_Refresh)
                     sqlCmd.CommandText = result.ProcName
 
                     sqlCmd.Parameters.AddRange(procParams.ToArray)

@@ -93,9 +93,9 @@ Namespace Silos.AssetStatus
 				If result.MasterData Is Nothing Then
 
 					result.CacheItemID = DateTime.Now.Ticks
-					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16135)
-					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16135)
-					result.MaxRows = APSV.DataLayer.GetMaxRows(16135)
+					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetStatus)
+					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetStatus)
+					result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetStatus)
 
 					Dim connection As New Connection
 

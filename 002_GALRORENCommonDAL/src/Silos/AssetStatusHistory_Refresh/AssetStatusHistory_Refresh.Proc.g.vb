@@ -51,7 +51,7 @@ Namespace Silos.AssetStatusHistory_Refresh
 					If connection.OpenConn(Me._appDbCredentials.Server, Me._appDbCredentials.Database, Me._appDbCredentials.UserName, Me._appDbCredentials.Password) = False Then Throw New Exception(connection.ConnectionError)
 					comm.Connection = connection.Conn
 					comm.CommandType = CommandType.StoredProcedure
-					comm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(22299))
+					comm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessAssetStatusHistory_Refresh))
 					comm.CommandText = result.ProcName
 					comm.Parameters.AddRange(resultParameters.ToArray)
 

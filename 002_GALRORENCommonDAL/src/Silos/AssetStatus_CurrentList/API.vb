@@ -130,9 +130,9 @@ Public Class API
 
                 ' Ticks become the entry's id, which CacheExists looks up.
                 result.CacheItemID = DateTime.Now.Ticks
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16672)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16672)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(16672)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetStatus_CurrentList)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetStatus_CurrentList)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetStatus_CurrentList)
                 Dim dbConnection As New Connection
                 Dim SQLCmd As SqlCommand
                 Dim SQLAdapter As New SqlDataAdapter

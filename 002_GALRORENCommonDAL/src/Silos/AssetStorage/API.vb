@@ -70,9 +70,9 @@ Public Class API
             If cacheItem.MasterData Is Nothing Then
                 ' Ticks serve as the id, so two loads within the same tick receive the same id.
                 cacheItem.CacheItemID = Date.Now.Ticks
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17124)
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17124)
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(17124)
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetStorage)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetStorage)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetStorage)
 
                 Dim galrorenConn As New Framework.Connection
                 Dim command As SqlClient.SqlCommand
@@ -177,7 +177,7 @@ Public Class API
                     Throw New Exception(galrorenConn.ConnectionError)
                 End If
 
-                command = New SqlClient.SqlCommand() With {.Connection = galrorenConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(17125), .CommandText = procResult.ProcName}
+                command = New SqlClient.SqlCommand() With {.Connection = galrorenConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveAssetStorage), .CommandText = procResult.ProcName}
                 command.Parameters.AddRange(parameterList.ToArray)
 
                 command.ExecuteNonQuery()
@@ -238,7 +238,7 @@ Public Class API
                     Throw New Exception(galrorenConn.ConnectionError)
                 End If
 
-                command = New SqlClient.SqlCommand() With {.Connection = galrorenConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(17123), .CommandText = procResult.ProcName}
+                command = New SqlClient.SqlCommand() With {.Connection = galrorenConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteAssetStorage), .CommandText = procResult.ProcName}
                 command.Parameters.AddRange(parameterList.ToArray)
 
                 command.ExecuteNonQuery()

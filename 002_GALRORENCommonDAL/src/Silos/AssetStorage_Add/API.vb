@@ -48,7 +48,7 @@ Public Class API
         cmd.Connection = conn.Conn
         cmd.CommandType = CommandType.StoredProcedure
         ' 17126 is also passed to DBWebCacheExpiry.Save below. Keep the two in step.
-        cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17126) 'Define the command timeout 
+        cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessAssetStorage_Add) 'Define the command timeout 
         cmd.CommandText = results.ProcName
         cmd.Parameters.AddRange(Parameters.ToArray)
         AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

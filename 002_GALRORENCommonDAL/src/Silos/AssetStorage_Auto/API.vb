@@ -41,7 +41,7 @@ Public Class API
         ' A supplied value wins even when it is 0, which SqlCommand treats as no time limit. A
         ' negative value throws on assignment. Only Nothing falls back to the configured timeout
         ' for 17128.
-        cmd.CommandTimeout = If(OverrideQueryTimeout, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17128)) 'Define the command timeout 
+        cmd.CommandTimeout = If(OverrideQueryTimeout, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessAssetStorage_Auto)) 'Define the command timeout 
         cmd.CommandText = results.ProcName
         cmd.Parameters.AddRange(Parameters.ToArray)
         AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -77,7 +77,7 @@ Public Class API
 				End If
 				sprocComm.Connection = conn.Conn
 				sprocComm.CommandType = CommandType.StoredProcedure
-				sprocComm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17127)
+				sprocComm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessAssetStorage_End)
 				sprocComm.CommandText = procResult.ProcName
 				sprocComm.Parameters.AddRange(parameterList.ToArray)
 				' Attached before the procedure runs, so messages raised during it are captured.

@@ -69,9 +69,9 @@ Public Class API
         ' Two entries created in the same tick would share an id, and CacheExists would return
         ' False for both.
         item.CacheItemID = Date.Now.Ticks
-        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19489)
-        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19489)
-        item.MaxRows = APSV.DataLayer.GetMaxRows(19489)
+        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetStorage_List)
+        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetStorage_List)
+        item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetStorage_List)
 
         Dim conn As New Connection
 

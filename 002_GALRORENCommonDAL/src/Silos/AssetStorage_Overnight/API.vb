@@ -59,7 +59,7 @@ Public Class API
                 Cmd.CommandType = CommandType.StoredProcedure
                 ' Nothing uses the configured timeout; an override of 0 means no time limit for
                 ' SqlCommand.
-                Cmd.CommandTimeout = If(OverrideQueryTimeout IsNot Nothing, OverrideQueryTimeout, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20651))
+                Cmd.CommandTimeout = If(OverrideQueryTimeout IsNot Nothing, OverrideQueryTimeout, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessAssetStorage_Overnight))
                 Cmd.CommandText = ProcResult.ProcName
                 Cmd.Parameters.AddRange(Parameters.ToArray)
 

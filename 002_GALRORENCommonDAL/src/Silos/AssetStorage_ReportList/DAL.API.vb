@@ -114,9 +114,9 @@ Namespace Silos.AssetStorage_ReportList
           ' The ID comes from the current clock ticks, so it is unique only if no two items are
           ' created in the same tick.
           ret.CacheItemID = Date.Now.Ticks
-          ret.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17700)
-          ret.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17700)
-          ret.MaxRows = APSV.DataLayer.GetMaxRows(17700)
+          ret.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetStorage_ReportList)
+          ret.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetStorage_ReportList)
+          ret.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetStorage_ReportList)
 
           Dim cnn As New DAL.Framework.Connection
           Dim dad As New SqlDataAdapter

@@ -83,9 +83,9 @@ Public Class API
             ' procedure is called.
             If item.MasterData Is Nothing Then
                 item.CacheItemID = Date.Now.Ticks
-                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19490)
-                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19490)
-                item.MaxRows = APSV.DataLayer.GetMaxRows(19490)
+                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetStorage_SummaryList)
+                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetStorage_SummaryList)
+                item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetStorage_SummaryList)
                 Dim connection As New Connection
                 Dim da As New SqlClient.SqlDataAdapter
                 Dim dt As New DataTable

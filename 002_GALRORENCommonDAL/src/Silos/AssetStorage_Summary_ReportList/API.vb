@@ -100,9 +100,9 @@ Public Class API
                 'If there are multiple roots in the cache, then this procedure will only have been run once
                 'to query and store all roots that shared the same parameters in ONE fetch.
                 ci.CacheItemID = Date.Now.Ticks
-                ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17701)
-                ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17701)
-                ci.MaxRows = APSV.DataLayer.GetMaxRows(17701)
+                ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetStorage_Summary_ReportList)
+                ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetStorage_Summary_ReportList)
+                ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetStorage_Summary_ReportList)
                 Dim cn As New Connection
                 Dim cmd As SqlCommand = Nothing
                 Dim da As New SqlDataAdapter

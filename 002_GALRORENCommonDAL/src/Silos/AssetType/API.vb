@@ -75,9 +75,9 @@ Public Class API
                 cacheResult.CacheItemID = DateTime.Now.Ticks
 
                 ' All three settings are read with the same key.
-                cacheResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16136)
-                cacheResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16136)
-                cacheResult.MaxRows = APSV.DataLayer.GetMaxRows(16136)
+                cacheResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetType)
+                cacheResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetType)
+                cacheResult.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetType)
 
                 Dim Conn As Connection = New Connection
 
@@ -207,7 +207,7 @@ Public Class API
                 Cmd = New SqlCommand
                 Cmd.Connection = Conn.Conn
                 Cmd.CommandType = CommandType.StoredProcedure
-                Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17661)
+                Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveAssetType)
                 Cmd.CommandText = procResult.ProcName
                 Cmd.Parameters.AddRange(allParams.ToArray)
 
@@ -276,7 +276,7 @@ Public Class API
                 Cmd = New SqlCommand
                 Cmd.Connection = Conn.Conn
                 Cmd.CommandType = CommandType.StoredProcedure
-                Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17660)
+                Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteAssetType)
                 Cmd.CommandText = procResult.ProcName
                 Cmd.Parameters.AddRange(allParams.ToArray)
 

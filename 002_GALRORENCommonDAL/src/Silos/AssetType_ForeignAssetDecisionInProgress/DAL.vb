@@ -78,9 +78,9 @@ Namespace Silos.AssetType_ForeignAssetDecisionInProgress
                     cm.CacheItemID = Date.Now.Ticks
 
                     ' Timeout, expiry and row limit are all read under the same data layer key.
-                    cm.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20424)
-                    cm.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20424)
-                    cm.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20424)
+                    cm.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetType_ForeignAssetDecisionInProgress)
+                    cm.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetType_ForeignAssetDecisionInProgress)
+                    cm.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetType_ForeignAssetDecisionInProgress)
 
                     Dim conn As New Framework.Connection
                     Dim cmd As SqlClient.SqlCommand

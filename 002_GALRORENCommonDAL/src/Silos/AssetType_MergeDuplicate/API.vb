@@ -72,7 +72,7 @@ Namespace Silos.AssetType_MergeDuplicate
                     If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22476)
+                    cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessAssetType_MergeDuplicate)
                     cmd.CommandText = Execute.ProcName
 
                     cmd.Parameters.AddRange(Params.ToArray)

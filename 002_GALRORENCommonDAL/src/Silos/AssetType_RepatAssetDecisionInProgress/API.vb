@@ -83,9 +83,9 @@ Public Class API
                 result.CacheItemID = DateTime.Now.Ticks
 
                 ' Timeout, expiry and row limit are all read under the same key.
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20425)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20425)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(20425)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetType_RepatAssetDecisionInProgress)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetType_RepatAssetDecisionInProgress)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetType_RepatAssetDecisionInProgress)
                 Dim conn As New GALROREN.Common.DAL.Framework.Connection
                 Dim cmd As SqlCommand
                 Dim da As New SqlDataAdapter

@@ -107,9 +107,9 @@ Public Class API
                 result.CacheItemID = DateTime.Now.Ticks
 
                 ' Timeout, expiry and row limit are all read under the same key.
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22554)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22554)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(22554)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAssetType_SimpleList)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAssetType_SimpleList)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAssetType_SimpleList)
                 Dim conn As New GALROREN.Common.DAL.Framework.Connection
                 Dim cmd As SqlCommand
                 Dim da As New SqlDataAdapter

@@ -107,9 +107,9 @@ Public Class API
                 ' The tick count serves as the entry ID. Two entries created in the same tick
                 ' would share an ID, and CacheExists would then report False for both.
                 _CacheItem.CacheItemID = Date.Now.Ticks
-                _CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18399)
-                _CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18399)
-                _CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(18399)
+                _CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_AssetSerialNoSearch)
+                _CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_AssetSerialNoSearch)
+                _CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_AssetSerialNoSearch)
 
                 ' --- Populate DB params ---
 

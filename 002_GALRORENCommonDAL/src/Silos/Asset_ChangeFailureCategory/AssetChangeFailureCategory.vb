@@ -79,7 +79,7 @@ Public Class API
 
                     _Command.Connection = _Connection.Conn
                     _Command.CommandType = CommandType.StoredProcedure
-                    _Command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19358)
+                    _Command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAsset_ChangeFailureCategory)
                     _Command.CommandText = _ProcResult.ProcName
                     _Command.Parameters.AddRange(_Params.ToArray)
 

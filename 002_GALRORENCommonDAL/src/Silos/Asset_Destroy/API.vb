@@ -91,7 +91,7 @@ Public Class API
                 '- set the command type for the sql which is the process name
                 dBCmd.CommandType = CommandType.StoredProcedure
                 '- adjust the query timeout
-                dBCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19359)
+                dBCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessAsset_Destroy)
                 '- set the name of the sp
                 dBCmd.CommandText = procData.ProcName
                 '- add the parameter to the command

@@ -87,9 +87,9 @@ Public Class API
 
                     ' The ticks of the fetch time become the ID that CacheExists searches for.
                     resultItem.CacheItemID = Date.Now.Ticks
-                    resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21944)
-                    resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21944)
-                    resultItem.MaxRows = APSV.DataLayer.GetMaxRows(21944)
+                    resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_DispatchOrderProcessing)
+                    resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_DispatchOrderProcessing)
+                    resultItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_DispatchOrderProcessing)
 
                     Dim connection As New Connection  'Setup DB Connection
                     Dim command As SqlCommand    'Define DB Command

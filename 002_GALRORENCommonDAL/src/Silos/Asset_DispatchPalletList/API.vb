@@ -81,9 +81,9 @@ Public Class API
 
                     ' The ticks of the fetch time become the ID that CacheExists searches for.
                     resultItem.CacheItemID = Date.Now.Ticks
-                    resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20628)
-                    resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20628)
-                    resultItem.MaxRows = APSV.DataLayer.GetMaxRows(20628)
+                    resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_DispatchPalletList)
+                    resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_DispatchPalletList)
+                    resultItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_DispatchPalletList)
 
                     Dim connection As New Connection  'Setup DB Connection
                     Dim command As SqlCommand    'Define DB Command

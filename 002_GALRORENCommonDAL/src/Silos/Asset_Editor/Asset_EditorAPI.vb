@@ -79,9 +79,9 @@ Namespace Silos.Asset_Editor
           ci.CacheItemID = Date.Now.Ticks 'used to identify a specific cache item saved in a collection of cache items that match the other params
           ' These settings are read on every cache miss, so a change takes effect on the next
           ' load.
-          ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18410)
-          ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18410)
-          ci.MaxRows = APSV.DataLayer.GetMaxRows(18410)
+          ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_Editor)
+          ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_Editor)
+          ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_Editor)
 
           Dim cn As New Framework.Connection
           Dim cmd As SqlClient.SqlCommand

@@ -135,9 +135,9 @@ Namespace Silos.Asset_Export
                 If Params.MasterData Is Nothing Then
                     Params.CacheItemID = DateTime.Now.Ticks
                     ' The same key is used for the timeout, expiry and row-limit lookups.
-                    Params.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18485)
-                    Params.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18485)
-                    Params.MaxRows = APSV.DataLayer.GetMaxRows(18485)
+                    Params.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_Export)
+                    Params.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_Export)
+                    Params.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_Export)
 
                     Dim cmn As New Connection
                     Dim adp As New SqlDataAdapter

@@ -75,7 +75,7 @@ Namespace Silos.Asset_FindAndReplace
                     xCmd.CommandType = CommandType.StoredProcedure
                     ' The same key, 19351, is used for the cache expiry save below. Change both
                     ' together.
-                    xCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19351)
+                    xCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAsset_FindAndReplace)
 
                     xCmd.CommandText = xProcData.ProcName
                     xCmd.Parameters.AddRange(xArgs.ToArray)

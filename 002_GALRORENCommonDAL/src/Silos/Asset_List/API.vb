@@ -213,9 +213,9 @@ SkipQueryAndApplyLinq1:
 
                     defaultCacheItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row cap all come from the same settings key.
-                    defaultCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16161)
-                    defaultCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16161)
-                    defaultCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16161)
+                    defaultCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_List)
+                    defaultCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_List)
+                    defaultCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_List)
 
                     Dim newConnection As New Framework.Connection
 

@@ -57,7 +57,7 @@ Namespace Silos.Asset_MergeDuplicate
 
 					comm.Connection = conn.Conn
 					comm.CommandType = CommandType.StoredProcedure
-					comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19333)
+					comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAsset_MergeDuplicate)
 					comm.CommandText = procResult.ProcName
 					comm.Parameters.AddRange(parameters.ToArray)
 

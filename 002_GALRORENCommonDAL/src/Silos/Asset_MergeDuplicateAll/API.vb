@@ -61,7 +61,7 @@ Namespace Silos.Asset_MergeDuplicateAll
                             com.CommandType = CommandType.StoredProcedure
                             ' The same number is passed to DBWebCacheExpiry.Save below; keep the
                             ' two in step.
-                            com.CommandTimeout = DataLayer.GetQueryTimeout(19357)
+                            com.CommandTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAsset_MergeDuplicateAll)
                             com.CommandText = r.ProcName
                             com.Parameters.AddRange(params.ToArray)
 

@@ -166,11 +166,11 @@ Namespace Silos.Asset_MissingStockLocationID
                     'and store a new cache item in the list to return...
 
                     newCacheItem.CacheItemID = Date.Now.Ticks
-                    newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16436)
+                    newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_MissingStockLocationID)
 
-                    newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16436)
+                    newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_MissingStockLocationID)
 
-                    newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16436)
+                    newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_MissingStockLocationID)
                     Dim connection As New Framework.Connection
 
                     Dim Command As SqlClient.SqlCommand

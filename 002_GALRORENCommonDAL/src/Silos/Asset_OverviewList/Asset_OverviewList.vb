@@ -93,9 +93,9 @@ Namespace Silos.Asset_OverviewList
 
                     ' Ticks serve as the cache id that CacheExists looks up.
                     index.CacheItemID = Date.Now.Ticks
-                    index.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19061)
-                    index.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19061)
-                    index.MaxRows = APSV.DataLayer.GetMaxRows(19061)
+                    index.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_OverviewList)
+                    index.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_OverviewList)
+                    index.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_OverviewList)
 
                     Dim cnn As New DAL.Framework.Connection
                     Dim cmd As SqlClient.SqlCommand

@@ -69,9 +69,9 @@ Namespace Silos.Asset_Query
                 If index.MasterData Is Nothing Then
 
                     index.CacheItemID = Date.Now.Ticks
-                    index.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17875)
-                    index.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17875)
-                    index.MaxRows = APSV.DataLayer.GetMaxRows(17875)
+                    index.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_Query)
+                    index.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_Query)
+                    index.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_Query)
 
                     Dim cnn As New DAL.Framework.Connection
                     Dim cmd As SqlClient.SqlCommand

@@ -55,7 +55,7 @@ Namespace Silos.Asset_Refresh
             If Not DAC.OpenConn(Me._appDbCredentials.Server, Me._appDbCredentials.Database, Me._appDbCredentials.UserName, Me._appDbCredentials.Password) Then Throw New Exception(DAC.ConnectionError)
             .Connection = DAC.Conn
             .CommandType = CommandType.StoredProcedure
-            .CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(19275))
+            .CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessAsset_Refresh))
             .CommandText = result.ProcName
             .Parameters.AddRange(SQLParameters.ToArray)
             AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -64,9 +64,9 @@ Namespace Silos.Asset_Search
         If result.MasterData Is Nothing Then
           ' The tick count gives each fetched entry its own ID.
           result.CacheItemID = Date.Now.Ticks
-          result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16258)
-          result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16258)
-          result.MaxRows = APSV.DataLayer.GetMaxRows(16258)
+          result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_Search)
+          result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_Search)
+          result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_Search)
           Dim DAC As New Connection
           Dim cmd As SqlCommand
           Dim adapter As New SqlDataAdapter

@@ -118,9 +118,9 @@ Namespace Silos.Asset_SimpleSearch
 
                     cacheItem.CacheItemID = Date.Now.Ticks
                     ' All three settings are read with the same key.
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21930)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21930)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21930)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_SimpleSearch)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_SimpleSearch)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_SimpleSearch)
 
                     Dim oConn As New Framework.Connection
 

@@ -69,9 +69,9 @@ Namespace Silos.Asset_StockCageList
 
                     cacheItem.CacheItemID = Date.Now.Ticks
                     ' All three settings are read with the same key.
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17899)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17899)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(17899)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_StockCageList)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_StockCageList)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_StockCageList)
 
                     Dim oConn As New Framework.Connection
 

@@ -150,9 +150,9 @@ Public Class API
 #Region "InitialiseRequest"
         'set the cache props
         cache.CacheItemID = DateTime.Now.Ticks 'this is unique id for the cache
-        cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20793)
-        cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20793)
-        cache.MaxRows = APSV.DataLayer.GetMaxRows(20793)
+        cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_StockTakeSearch)
+        cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_StockTakeSearch)
+        cache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_StockTakeSearch)
 
       Dim conn As New Framework.Connection
       Dim sqlCmd As SqlClient.SqlCommand

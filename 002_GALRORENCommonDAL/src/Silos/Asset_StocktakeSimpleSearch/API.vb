@@ -73,9 +73,9 @@ Public Class API
       If DALCacheItem.MasterData Is Nothing Then
         ' Retrieve the data from the DB.
         DALCacheItem.CacheItemID = DateTime.Now.Ticks
-        DALCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21971)
-        DALCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21971)
-        DALCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21971)
+        DALCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_StocktakeSimpleSearch)
+        DALCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_StocktakeSimpleSearch)
+        DALCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_StocktakeSimpleSearch)
 
         Dim con As New Framework.Connection
         Dim cmd As SqlCommand

@@ -57,7 +57,7 @@ Public Class API
         'Set up the command object used to execute the proc
         command.Connection = dbConn.Conn
         command.CommandType = CommandType.StoredProcedure
-        command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21375)
+        command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessAsset_UpdateAssetType)
         command.CommandText = result.ProcName
         'Add the parameters to the command object
         command.Parameters.AddRange(params.ToArray)

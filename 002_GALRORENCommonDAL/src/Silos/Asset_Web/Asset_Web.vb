@@ -121,9 +121,9 @@ Public Class API
                 ' Ids come from the clock in 100 nanosecond ticks and must be unique in the list
                 ' for CacheExists to find them.
                 currentItem.CacheItemID = Date.Now.Ticks
-                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18390)
-                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18390)
-                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(18390)
+                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_Web)
+                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_Web)
+                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_Web)
 
                 Dim currentConnection As New GALROREN.Common.DAL.Framework.Connection
                 Dim currentCommand As SqlCommand

@@ -122,9 +122,9 @@ Public Class API
                 ' CacheExists needs exactly one match per id, so ids must stay distinct within the
                 ' list. One tick is 100 nanoseconds.
                 currentItem.CacheItemID = Date.Now.Ticks
-                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18388)
-                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18388)
-                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(18388)
+                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetAsset_WebList)
+                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetAsset_WebList)
+                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetAsset_WebList)
 
                 Dim currentConnection As New GALROREN.Common.DAL.Framework.Connection
                 Dim currentCommand As SqlCommand

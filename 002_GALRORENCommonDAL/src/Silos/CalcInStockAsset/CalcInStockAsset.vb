@@ -70,9 +70,9 @@ Public Class API
                 ' The tick count doubles as the id that CacheExists looks up.
                 result.CacheItemID = DateTime.Now.Ticks
                 ' Timeout, expiry and row limit all come from settings under the same key.
-                result.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22010)
-                result.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22010)
-                result.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22010)
+                result.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetCalcInStockAsset)
+                result.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetCalcInStockAsset)
+                result.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetCalcInStockAsset)
 
                 Dim d As New GALROREN.Common.DAL.Framework.Connection
                 Dim cmd As Microsoft.Data.SqlClient.SqlCommand

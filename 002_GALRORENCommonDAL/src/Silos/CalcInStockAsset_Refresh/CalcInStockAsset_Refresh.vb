@@ -69,7 +69,7 @@ Public Class API
                 cmd.CommandType = System.Data.CommandType.StoredProcedure
                 ' A supplied timeout wins; otherwise the setting under key 22011 applies.
                 ' CommandTimeout counts seconds and 0 waits without limit.
-                cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22011))
+                cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessCalcInStockAsset_Refresh))
                 cmd.CommandText = ProcResult.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
 

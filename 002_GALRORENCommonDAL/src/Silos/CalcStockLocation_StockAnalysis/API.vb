@@ -105,9 +105,9 @@ Namespace Silos.CalcStockLocation_StockAnalysis
                 If cacheItem.MasterData Is Nothing Then
                     ' The tick count at fetch time becomes the item's ID.
                     cacheItem.CacheItemID = Date.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21524)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21524)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21524)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetCalcStockLocation_StockAnalysis)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetCalcStockLocation_StockAnalysis)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetCalcStockLocation_StockAnalysis)
                     Dim dbConnection As New GALROREN.Common.DAL.Framework.Connection
                     Dim sqlCommand As SqlCommand
                     Dim dataAdapter As New SqlDataAdapter

@@ -69,7 +69,7 @@ Public Class API
                 cmd.CommandType = System.Data.CommandType.StoredProcedure
                 ' The caller's timeout takes priority; without one, the setting under key 21525 is
                 ' used. The value is in seconds, and 0 means no limit.
-                cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21525))
+                cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessCalcStockLocation_StockAnalysisRefresh))
                 cmd.CommandText = ProcResult.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
 

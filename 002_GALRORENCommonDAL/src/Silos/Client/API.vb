@@ -95,9 +95,9 @@ Public Class API
                 Result.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row cap are read from config only when fetching, so a reused
                 ' item keeps the values from when it was loaded.
-                Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16147)
-                Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16147)
-                Result.MaxRows = APSV.DataLayer.GetMaxRows(16147)
+                Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetClient)
+                Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetClient)
+                Result.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetClient)
 
                 Dim oConn As New DAL.Framework.Connection
                 Dim oCmd As SqlClient.SqlCommand
@@ -257,7 +257,7 @@ Public Class API
                 oCmd = New SqlClient.SqlCommand With {
                         .Connection = oConn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16159),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveClient),
                         .CommandText = Result.ProcName
                     }
                 oCmd.Parameters.AddRange(oParams.ToArray)
@@ -341,7 +341,7 @@ Public Class API
                 oCmd = New SqlClient.SqlCommand With {
                         .Connection = oConn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16153),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteClient),
                         .CommandText = Result.ProcName
                     }
                 oCmd.Parameters.AddRange(oParams.ToArray)

@@ -66,9 +66,9 @@ Namespace Silos.ClientAsset
                 If cacheItem.MasterData Is Nothing Then
 
                     cacheItem.CacheItemID = Date.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19624)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19624)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19624)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientAsset)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientAsset)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientAsset)
 
                     Dim connection As New GALROREN.Common.DAL.Framework.Connection()
                     Dim sqlCommand As Microsoft.Data.SqlClient.SqlCommand

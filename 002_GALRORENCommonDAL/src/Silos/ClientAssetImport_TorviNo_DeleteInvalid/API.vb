@@ -55,7 +55,7 @@ Namespace Silos.ClientAssetImport_TorviNo_DeleteInvalid
                dbCommand.CommandType = Data.CommandType.StoredProcedure
                ' The same id sets the timeout and, below, the web cache entry to save; change both
                ' together.
-               dbCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20311)
+               dbCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientAssetImport_TorviNo_DeleteInvalid)
                dbCommand.CommandText = ret.ProcName
                dbCommand.Parameters.AddRange(parms.ToArray)
 

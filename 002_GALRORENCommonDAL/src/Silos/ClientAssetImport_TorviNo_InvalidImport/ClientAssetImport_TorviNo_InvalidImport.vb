@@ -57,9 +57,9 @@ Public Class API
       If ProcItem.MasterData Is Nothing Then
 
         ProcItem.CacheItemID = Date.Now.Ticks
-        ProcItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20309)
-        ProcItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20309)
-        ProcItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20309)
+        ProcItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientAssetImport_TorviNo_InvalidImport)
+        ProcItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientAssetImport_TorviNo_InvalidImport)
+        ProcItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientAssetImport_TorviNo_InvalidImport)
 
         Dim dbConn As New Connection
         Dim sqlCMD As SqlCommand

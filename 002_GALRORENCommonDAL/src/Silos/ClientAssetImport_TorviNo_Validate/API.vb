@@ -59,7 +59,7 @@ Public Class API
         sqlCMD.Connection = dbConn.Conn
         sqlCMD.CommandType = CommandType.StoredProcedure
         ' The same key 20293 is passed to DBWebCacheExpiry.Save below.
-        sqlCMD.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20293)
+        sqlCMD.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientAssetImport_TorviNo_Validate)
         sqlCMD.CommandText = ExecutionItem.ProcName
 
         sqlCMD.Parameters.AddRange(Parameters.ToArray)

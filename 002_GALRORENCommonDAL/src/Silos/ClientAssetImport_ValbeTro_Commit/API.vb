@@ -63,7 +63,7 @@ Namespace Silos.ClientAssetImport_ValbeTro_Commit
                     command.Connection = connection.Conn
                     command.CommandType = CommandType.StoredProcedure
                     ' A null override falls back to DataLayer.GetQueryTimeout.
-                    command.CommandTimeout = If(OverrideQueryTimeout Is Nothing, DataLayer.GetQueryTimeout(20294), OverrideQueryTimeout)
+                    command.CommandTimeout = If(OverrideQueryTimeout Is Nothing, DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientAssetImport_ValbeTro_Commit), OverrideQueryTimeout)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray)
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -62,7 +62,7 @@ Namespace Silos.ClientAssetImport_ValbeTro_Delete
                     command.Connection = connection.Conn
                     command.CommandType = CommandType.StoredProcedure
                     ' A null override falls back to DataLayer.GetQueryTimeout.
-                    command.CommandTimeout = If(OverrideQueryTimeout Is Nothing, DataLayer.GetQueryTimeout(20341), OverrideQueryTimeout)
+                    command.CommandTimeout = If(OverrideQueryTimeout Is Nothing, DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientAssetImport_ValbeTro_Delete), OverrideQueryTimeout)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray)
                     ' Server messages are collected into the builder created for this

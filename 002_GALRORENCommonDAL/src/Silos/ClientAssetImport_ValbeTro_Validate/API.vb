@@ -63,7 +63,7 @@ Namespace Silos.ClientAssetImport_ValbeTro_Validate
                     command.CommandType = CommandType.StoredProcedure
                     ' There is no override here; the timeout always comes from
                     ' DataLayer.GetQueryTimeout.
-                    command.CommandTimeout = DataLayer.GetQueryTimeout(20295)
+                    command.CommandTimeout = DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientAssetImport_ValbeTro_Validate)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray)
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

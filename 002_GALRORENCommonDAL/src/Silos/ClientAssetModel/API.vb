@@ -81,9 +81,9 @@ Namespace Silos.ClientAssetModel
           cacheItem.CacheItemID = Date.Now.Ticks
           ' Timeout, expiry and row limit are read from the data layer on every fetch, so setting
           ' changes apply to the next query.
-          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17841)
-          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17841)
-          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(17841)
+          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientAssetModel)
+          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientAssetModel)
+          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientAssetModel)
 
           Dim oConnection As New Connection
           Dim cmd As SqlCommand
@@ -190,7 +190,7 @@ Namespace Silos.ClientAssetModel
           cmd = New SqlCommand With {
               .Connection = oConnection.Conn,
               .CommandType = CommandType.StoredProcedure,
-              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(17842),
+              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveClientAssetModel),
               .CommandText = result.ProcName
           }
           cmd.Parameters.AddRange(Parameters.ToArray)
@@ -254,7 +254,7 @@ Namespace Silos.ClientAssetModel
           cmd = New SqlCommand With {
               .Connection = oConnection.Conn,
               .CommandType = CommandType.StoredProcedure,
-              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(17840),
+              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteClientAssetModel),
               .CommandText = result.ProcName
           }
           cmd.Parameters.AddRange(Parameters.ToArray)

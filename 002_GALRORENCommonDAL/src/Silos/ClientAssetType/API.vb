@@ -66,7 +66,7 @@ Namespace Silos.ClientAssetType
           If Not oConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(oConnection.ConnectionError)
           cmd.Connection = oConnection.Conn
           cmd.CommandType = CommandType.StoredProcedure
-          cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20159)
+          cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientAssetType)
           cmd.CommandText = result.ProcName
           cmd.Parameters.AddRange(Parameters.ToArray)
           ' The handler is attached before execution so PRINT and

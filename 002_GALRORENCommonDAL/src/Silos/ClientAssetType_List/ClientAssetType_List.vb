@@ -70,9 +70,9 @@ Namespace Silos.ClientAssetType_List
 
                     ' The tick count at query time becomes the id that CacheExists looks up.
                     cacheItem.CacheItemID = Date.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20157)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20157)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20157)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientAssetType_List)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientAssetType_List)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientAssetType_List)
 
                     Dim connection As New GALROREN.Common.DAL.Framework.Connection()
                     Dim sqlCommand As Microsoft.Data.SqlClient.SqlCommand

@@ -92,10 +92,10 @@ Public Class API
                 cItem.CacheItemID = Date.Now.Ticks
 
                 ' The same setting ID, 20334, is used for timeout, expiry and row limit.
-                cItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20334)
-                cItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20334)
+                cItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientAsset_SummaryList)
+                cItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientAsset_SummaryList)
 
-                cItem.MaxRows = APSV.DataLayer.GetMaxRows(20334)
+                cItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientAsset_SummaryList)
 
                 Dim conn As GALROREN.Common.DAL.Framework.Connection = New Framework.Connection
                 Dim sqlComm As SqlCommand

@@ -64,10 +64,10 @@ Public Class API
                 cItem.CacheItemID = Date.Now.Ticks
 
                 ' The same setting ID, 20291, is used for timeout, expiry and row limit.
-                cItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20291)
-                cItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20291)
+                cItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientAsset_ValbeTro_ImportCount)
+                cItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientAsset_ValbeTro_ImportCount)
 
-                cItem.MaxRows = APSV.DataLayer.GetMaxRows(20291)
+                cItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientAsset_ValbeTro_ImportCount)
 
                 Dim conn As GALROREN.Common.DAL.Framework.Connection = New Framework.Connection
                 Dim sqlComm As SqlCommand

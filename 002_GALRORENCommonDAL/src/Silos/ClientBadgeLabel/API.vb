@@ -65,9 +65,9 @@ Namespace Silos.ClientBadgeLabel
 
           ' The current tick count becomes the ID that CacheExists looks up.
           resultItem.CacheItemID = Date.Now.Ticks
-          resultItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20329)
-          resultItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20329)
-          resultItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20329)
+          resultItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetClientBadgeLabel)
+          resultItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetClientBadgeLabel)
+          resultItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetClientBadgeLabel)
 
           Dim conn As New Connection()
           Dim cmd As SqlCommand
@@ -178,7 +178,7 @@ Namespace Silos.ClientBadgeLabel
           cmd = New SqlCommand With {
               .Connection = conn.Conn,
               .CommandType = CommandType.StoredProcedure,
-              .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20330),
+              .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_SaveClientBadgeLabel),
               .CommandText = result.ProcName
           }
           cmd.Parameters.AddRange([Params].ToArray)
@@ -242,7 +242,7 @@ Namespace Silos.ClientBadgeLabel
           cmd = New SqlCommand With {
               .Connection = conn.Conn,
               .CommandType = CommandType.StoredProcedure,
-              .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20328),
+              .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_DeleteClientBadgeLabel),
               .CommandText = result.ProcName
           }
           cmd.Parameters.AddRange([params].ToArray)

@@ -66,9 +66,9 @@ Public Class API
             If ret.MasterData Is Nothing Then
                 ' Get the data
                 ret.CacheItemID = Date.Now.Ticks
-                ret.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21696)
-                ret.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21696)
-                ret.MaxRows = APSV.DataLayer.GetMaxRows(21696)
+                ret.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoice)
+                ret.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoice)
+                ret.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoice)
 
                 Dim cnn As New Connection
                 Dim cmd As SqlClient.SqlCommand
@@ -231,7 +231,7 @@ Public Class API
                 Dim cmd As New SqlClient.SqlCommand() With {
                     .Connection = cnn.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21698),
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveClientInvoice),
                     .CommandText = ret.ProcName
                 }
 
@@ -301,7 +301,7 @@ Public Class API
                 Dim cmd As New SqlClient.SqlCommand() With {
                     .Connection = cnn.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(22580),
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteClientInvoice),
                     .CommandText = ret.ProcName
                 }
 

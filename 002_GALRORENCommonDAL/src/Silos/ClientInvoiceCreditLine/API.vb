@@ -102,9 +102,9 @@ Public Class API
 				requestItem.CacheItemID = Date.Now.Ticks
 				' Timeout, expiry and row limit are read on each load using key 22167. Save uses
 				' 22170 and Delete uses 22164.
-				requestItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22167)
-				requestItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22167)
-				requestItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22167)
+				requestItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceCreditLine)
+				requestItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceCreditLine)
+				requestItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceCreditLine)
 
 				'get raw data from db as a datatable
 				Dim db As New DAL.Framework.Connection
@@ -243,7 +243,7 @@ Public Class API
 				cmd = New Microsoft.Data.SqlClient.SqlCommand With {
 					.Connection = db.Conn,
 					.CommandType = Data.CommandType.StoredProcedure,
-					.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22170),
+					.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveClientInvoiceCreditLine),
 					.CommandText = pr.ProcName
 				}
 
@@ -334,7 +334,7 @@ Public Class API
 				cmd = New Microsoft.Data.SqlClient.SqlCommand With {
 					.Connection = db.Conn,
 					.CommandType = Data.CommandType.StoredProcedure,
-					.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22164),
+					.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteClientInvoiceCreditLine),
 					.CommandText = pr.ProcName
 				}
 

@@ -62,9 +62,9 @@ Public Class API
 			' A new CacheItem has no MasterData, so having none here means no cached item matched.
 			If result.MasterData Is Nothing Then
 				result.CacheItemID = DateTime.Now.Ticks
-				result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22193)
-				result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22193)
-				result.MaxRows = APSV.DataLayer.GetMaxRows(22193)
+				result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceCreditLine_List)
+				result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceCreditLine_List)
+				result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceCreditLine_List)
 				Dim conn As New Connection
 				Dim objCommand As SqlCommand,
 						objAdapter As New SqlDataAdapter,

@@ -62,9 +62,9 @@ Public Class API
 			' the expiry and the row cap.
 			If result.MasterData Is Nothing Then
 				result.CacheItemID = DateTime.Now.Ticks
-				result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22168)
-				result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22168)
-				result.MaxRows = APSV.DataLayer.GetMaxRows(22168)
+				result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetClientInvoiceDebitLine)
+				result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetClientInvoiceDebitLine)
+				result.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetClientInvoiceDebitLine)
 				Dim conn As New Connection
 				Dim objCommand As SqlCommand,
 						objAdapter As New SqlDataAdapter,
@@ -160,7 +160,7 @@ Public Class API
 			Try
 				If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(conn.ConnectionError)
 
-			objCommand = New SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(22171), .CommandText = spResult.ProcName}
+			objCommand = New SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveClientInvoiceDebitLine), .CommandText = spResult.ProcName}
 				objCommand.Parameters.AddRange(Parameters.ToArray())
 				objCommand.ExecuteNonQuery()
 
@@ -213,7 +213,7 @@ Public Class API
 			Try
 				If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(conn.ConnectionError)
 
-			objCommand = New SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(22165), .CommandText = spResult.ProcName}
+			objCommand = New SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteClientInvoiceDebitLine), .CommandText = spResult.ProcName}
 				objCommand.Parameters.AddRange(Parameters.ToArray())
 				objCommand.ExecuteNonQuery()
 

@@ -76,9 +76,9 @@ Public Class API
 
 				' Ticks give a new id per load. Two loads in the same tick would share one.
 				resultItem.CacheItemID = DateTime.Now.Ticks
-				resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22191)
-				resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22191)
-				resultItem.MaxRows = APSV.DataLayer.GetMaxRows(22191)
+				resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceDebitLine_List)
+				resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceDebitLine_List)
+				resultItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceDebitLine_List)
 
 				Dim dbConn As New GALROREN.Common.DAL.Framework.Connection
 				Dim objComm As SqlCommand

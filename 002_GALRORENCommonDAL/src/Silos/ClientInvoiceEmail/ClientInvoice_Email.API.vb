@@ -92,9 +92,9 @@ Namespace Silos.ClientInvoiceEmail
           oCacheItem.CacheItemID = Date.Now.Ticks
           ' The same key is passed for the timeout, the expiry and the max rows, so all three come
           ' from one settings entry.
-          oCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22249)
-          oCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22249)
-          oCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22249)
+          oCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetClientInvoiceEmail)
+          oCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetClientInvoiceEmail)
+          oCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetClientInvoiceEmail)
 
           Using cn As New Connection, da As New SqlDataAdapter
 
@@ -242,7 +242,7 @@ Namespace Silos.ClientInvoiceEmail
             End If
 
             ' create command
-            cm = New SqlCommand() With {.Connection = cn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(22252), .CommandText = oProcResult.ProcName}
+            cm = New SqlCommand() With {.Connection = cn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_SaveClientInvoiceEmail), .CommandText = oProcResult.ProcName}
             cm.Parameters.AddRange(Parameters.ToArray)
 
             ' run the proc

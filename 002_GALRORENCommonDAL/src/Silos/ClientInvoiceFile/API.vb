@@ -76,9 +76,9 @@ Public Class API
                 ' Ticks supply the id that CacheExists looks up. Two loads within the same tick
                 ' would share one id, and CacheExists would then report False for it.
                 item.CacheItemID = Date.Now.Ticks
-                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22418)
-                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22418)
-                item.MaxRows = APSV.DataLayer.GetMaxRows(22418)
+                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceFile)
+                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceFile)
+                item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceFile)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand
@@ -203,7 +203,7 @@ Public Class API
                 comm = New SqlCommand() With {
                     .Connection = conn.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(22187),
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveClientInvoiceFile),
                     .CommandText = proc.ProcName
                 }
 
@@ -278,7 +278,7 @@ Public Class API
                 comm = New SqlCommand() With {
                     .Connection = conn.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(22413),
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteClientInvoiceFile),
                     .CommandText = proc.ProcName
                 }
 

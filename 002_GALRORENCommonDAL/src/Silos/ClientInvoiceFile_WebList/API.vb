@@ -139,9 +139,9 @@ Public Class API
                 requestedCacheItem.CacheItemID = DateTime.Now.Ticks
                 ' All three settings share key 22420, so changing that entry changes timeout,
                 ' expiry and row cap together.
-                requestedCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22420)
-                requestedCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22420)
-                requestedCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22420)
+                requestedCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceFile_WebList)
+                requestedCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceFile_WebList)
+                requestedCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceFile_WebList)
 
                 Dim appDB As New Connection
                 Dim cmd As SqlCommand

@@ -104,9 +104,9 @@ Namespace Silos.ClientInvoiceGroup
         If cw.MasterData Is Nothing Then
           cw.CacheItemID = Date.Now.Ticks
           ' Timeout, expiry and row limit all come from the same key.
-          cw.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21682)
-          cw.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21682)
-          cw.MaxRows = APSV.DataLayer.GetMaxRows(21682)
+          cw.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetClientInvoiceGroup)
+          cw.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetClientInvoiceGroup)
+          cw.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetClientInvoiceGroup)
 
           Dim dbcn As Connection = New Connection, sc As SqlCommand, sa As New SqlDataAdapter, dt As New DataTable
           Dim exId As Long = Date.Now.Ticks
@@ -201,7 +201,7 @@ Namespace Silos.ClientInvoiceGroup
           If Not dbcn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbcn.ConnectionError)
 
           sc = New SqlCommand With {.Connection = dbcn.Conn, .CommandType = CommandType.StoredProcedure,
-            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21684), .CommandText = nr.ProcName}
+            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveClientInvoiceGroup), .CommandText = nr.ProcName}
           sc.Parameters.AddRange(ePar.ToArray)
           sc.ExecuteNonQuery()
 
@@ -261,7 +261,7 @@ Namespace Silos.ClientInvoiceGroup
           If Not dbcn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbcn.ConnectionError)
 
           sc = New SqlCommand With {.Connection = dbcn.Conn, .CommandType = CommandType.StoredProcedure,
-            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21681), .CommandText = nr.ProcName}
+            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteClientInvoiceGroup), .CommandText = nr.ProcName}
           sc.Parameters.AddRange(ePar.ToArray)
           sc.ExecuteNonQuery()
 

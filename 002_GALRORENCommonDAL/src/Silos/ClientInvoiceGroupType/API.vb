@@ -111,9 +111,9 @@ Public Class API
                 requestedCacheItem.CacheItemID = DateTime.Now.Ticks
                 ' All three settings share key 21683, so that entry sets timeout, expiry and row
                 ' cap together.
-                requestedCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21683)
-                requestedCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21683)
-                requestedCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21683)
+                requestedCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceGroupType)
+                requestedCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceGroupType)
+                requestedCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceGroupType)
 
                 Dim appDB As New Connection
                 Dim cmd As SqlCommand

@@ -56,9 +56,9 @@ Public Class API
 			If _DesiredCache.MasterData Is Nothing Then
 				_DesiredCache.CacheItemID = Date.Now.Ticks
 				' Timeout, expiry and row cap are all read with the same key.
-				_DesiredCache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22353)
-				_DesiredCache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22353)
-				_DesiredCache.MaxRows = APSV.DataLayer.GetMaxRows(22353)
+				_DesiredCache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceJournal)
+				_DesiredCache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceJournal)
+				_DesiredCache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceJournal)
 				Dim _Conn As New GALROREN.Common.DAL.Framework.Connection
 				Dim _Cmd As SqlCommand
 				Dim _DataAdapter As New SqlDataAdapter

@@ -135,9 +135,9 @@ Namespace Silos.ClientInvoiceLine
                 If cacheItem.MasterData Is Nothing Then
 
                     cacheItem.CacheItemID = DateTime.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21666)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21666)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21666)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceLine)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceLine)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceLine)
 
                     ' create new database connection and get MasterData
                     Dim conn As New Connection

@@ -83,9 +83,9 @@ Namespace Silos.ClientInvoiceLineType_GridList
           ' The tick count becomes the cache id and is not otherwise checked for uniqueness.
           result.CacheItemID = DateTime.Now.Ticks
 
-          result.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21608)
-          result.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(21608)
-          result.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(21608)
+          result.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceLineType_GridList)
+          result.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceLineType_GridList)
+          result.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceLineType_GridList)
 
 
           Dim connection As New Connection

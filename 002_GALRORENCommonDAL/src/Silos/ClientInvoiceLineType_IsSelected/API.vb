@@ -60,7 +60,7 @@ Namespace Silos.ClientInvoiceLineType_IsSelected
 
           sqlCommand.Connection = connection.Conn
           sqlCommand.CommandType = CommandType.StoredProcedure
-          sqlCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21609)
+          sqlCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientInvoiceLineType_IsSelected)
           sqlCommand.CommandText = result.ProcName
           sqlCommand.Parameters.AddRange(Parameters.ToArray)
           ' Each call has its own builder so that no messages from other calls are included.

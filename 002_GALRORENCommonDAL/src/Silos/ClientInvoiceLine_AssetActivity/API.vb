@@ -59,9 +59,9 @@ Namespace Silos.ClientInvoiceLine_AssetActivity
                 ' item matched and the procedure must run.
                 If oCacheItem.MasterData Is Nothing Then
                     oCacheItem.CacheItemID = Date.Now.Ticks
-                    oCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22264)
-                    oCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22264)
-                    oCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22264)
+                    oCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_AssetActivity)
+                    oCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_AssetActivity)
+                    oCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_AssetActivity)
                     Dim oConnection As New Framework.Connection
                     Dim oCommand As SqlCommand
                     Dim oDataAdapter As New SqlDataAdapter

@@ -52,9 +52,9 @@ Namespace Silos.ClientInvoiceLine_AssetStorage
                 If oCacheItem.MasterData Is Nothing Then
                     ' The id is the start time in 100-nanosecond ticks.
                     oCacheItem.CacheItemID = Date.Now.Ticks
-                    oCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22265)
-                    oCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22265)
-                    oCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22265)
+                    oCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_AssetStorage)
+                    oCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_AssetStorage)
+                    oCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_AssetStorage)
                     Dim oConnection As New Framework.Connection
                     Dim oCommand As SqlCommand
                     Dim oDataAdapter As New SqlDataAdapter

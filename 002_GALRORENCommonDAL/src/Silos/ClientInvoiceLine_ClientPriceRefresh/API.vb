@@ -71,7 +71,7 @@ Namespace Silos.ClientInvoiceLine_ClientPriceRefresh
 					cmd.CommandType = CommandType.StoredProcedure
 					' An explicit override takes precedence over the configured timeout for this
 					' silo.
-					cmd.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(21668), CInt(OverrideQueryTimeout))
+					cmd.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientInvoiceLine_ClientPriceRefresh), CInt(OverrideQueryTimeout))
 					cmd.CommandText = _result.ProcName
 
 					'# add the parameters for this sproc (parameter objects get consumed [orphaned] so we have to re-create them for every call)

@@ -69,9 +69,9 @@ Private ReadOnly _appDbCredentials As Framework.AppDBCredentials
 
 					' The tick count also serves as this item's cache id.
 					result.CacheItemID = DateTime.Now.Ticks
-					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22266)
-					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22266)
-					result.MaxRows = APSV.DataLayer.GetMaxRows(22266)
+					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_CostPlusTransport)
+					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_CostPlusTransport)
+					result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_CostPlusTransport)
 
 					Dim dc = New Framework.Connection
 					Dim cmd As SqlClient.SqlCommand

@@ -179,9 +179,9 @@ Namespace Silos.ClientInvoiceLine_ExportList
           ' The tick count becomes the ID that CacheExists looks up.
           CacheItem.CacheItemID = Now.Ticks
           ' The timeout, expiry minutes and row cap all come from the same settings key.
-          CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22483)
-          CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22483)
-          CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22483)
+          CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_ExportList)
+          CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_ExportList)
+          CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_ExportList)
 
           Dim Connection As New Framework.Connection
           Dim Command As SqlCommand

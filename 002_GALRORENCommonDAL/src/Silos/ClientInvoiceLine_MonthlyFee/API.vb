@@ -78,9 +78,9 @@ Public Class API
 				' Ticks are 100-nanosecond units, so entries created within the same tick share an
 				' id.
 				ci.CacheItemID = Date.Now.Ticks
-				ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22268)
-				ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22268)
-				ci.MaxRows = APSV.DataLayer.GetMaxRows(22268)
+				ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_MonthlyFee)
+				ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_MonthlyFee)
+				ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_MonthlyFee)
 
 				Dim cn As New Connection
 				Dim cmd As SqlClient.SqlCommand

@@ -80,7 +80,7 @@ Namespace Silos.ClientInvoiceLine_Refresh
 
 					cmd.Connection = conn.Conn
 					cmd.CommandType = CommandType.StoredProcedure
-					cmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(21669))
+					cmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientInvoiceLine_Refresh))
 					cmd.CommandText = ProcResult.ProcName
 					cmd.Parameters.AddRange(LinqParameters.ToArray)
 

@@ -77,9 +77,9 @@ Namespace Silos.ClientInvoiceLine_ReportList
 				If result.MasterData Is Nothing Then
 					result.CacheItemID = DateTime.Now.Ticks
 
-					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22013)
-					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22013)
-					result.MaxRows = APSV.DataLayer.GetMaxRows(22013)
+					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_ReportList)
+					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_ReportList)
+					result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_ReportList)
 
 					Dim conn As New Connection
 					Dim cmd As SqlClient.SqlCommand, sda As New SqlClient.SqlDataAdapter, dt As New DataTable

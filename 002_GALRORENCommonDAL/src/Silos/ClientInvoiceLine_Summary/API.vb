@@ -109,9 +109,9 @@ Then
                     ' This is the ID that CacheExists looks up.
                     res.CacheItemID = Date.Now.Ticks
                     ' The same key drives timeout, expiry and row cap for this procedure.
-                    res.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21667)
-                    res.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21667)
-                    res.MaxRows = APSV.DataLayer.GetMaxRows(21667)
+                    res.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_Summary)
+                    res.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_Summary)
+                    res.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_Summary)
 
                     Dim appConn As New Connection
 

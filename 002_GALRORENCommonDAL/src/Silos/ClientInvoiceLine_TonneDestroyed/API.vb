@@ -73,9 +73,9 @@ Public Class API
 
                 cacheItem.CacheItemID = DateTime.Now.Ticks
                 ' All three settings use the same key, so change them together.
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22435)
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22435)
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22435)
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_TonneDestroyed)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_TonneDestroyed)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceLine_TonneDestroyed)
 
                 Dim Conn As New Connection
                 Dim sqlCMD As Microsoft.Data.SqlClient.SqlCommand

@@ -73,9 +73,9 @@ Public Class API
 
                 cacheItem.CacheItemID = DateTime.Now.Ticks
                 ' All three settings use the same key, so change them together.
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22294)
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22294)
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22294)
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceNominalBreakdown)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceNominalBreakdown)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceNominalBreakdown)
 
                 Dim Conn As New Connection
                 Dim sqlCMD As Microsoft.Data.SqlClient.SqlCommand

@@ -67,7 +67,7 @@ Public Class API
                 sqlCMD.Connection = db.Conn
                 sqlCMD.CommandType = CommandType.StoredProcedure
                 ' The same key is passed to DBWebCacheExpiry.Save below.
-                sqlCMD.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22293)
+                sqlCMD.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientInvoiceNominalBreakdown_Refresh)
                 sqlCMD.CommandText = procResult.ProcName
                 sqlCMD.Parameters.AddRange(parameters.ToArray)
 

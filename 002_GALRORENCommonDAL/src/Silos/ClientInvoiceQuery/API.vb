@@ -94,9 +94,9 @@ Namespace Silos.ClientInvoiceQuery
           cacheItem.CacheItemID = Date.Now.Ticks
           ' Timeout, expiry and row limit all come from the same key, so they stay consistent for
           ' this query.
-          cacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22183)
-          cacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22183)
-          cacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22183)
+          cacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_GetClientInvoiceQuery)
+          cacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(DAL.Constants.Enums.DBProcData.usp_GetClientInvoiceQuery)
+          cacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(DAL.Constants.Enums.DBProcData.usp_GetClientInvoiceQuery)
 
           Dim cnn As New DAL.Framework.Connection
           Dim cmd As SqlClient.SqlCommand
@@ -275,7 +275,7 @@ Namespace Silos.ClientInvoiceQuery
           cmd = New SqlClient.SqlCommand
           cmd.Connection = cnn.Conn
           cmd.CommandType = CommandType.StoredProcedure
-          cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22188)
+          cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_SaveClientInvoiceQuery)
           cmd.CommandText = procResult.ProcName
           cmd.Parameters.AddRange(parameters.ToArray)
 
@@ -399,7 +399,7 @@ Namespace Silos.ClientInvoiceQuery
           cmd = New SqlClient.SqlCommand
           cmd.Connection = cnn.Conn
           cmd.CommandType = CommandType.StoredProcedure
-          cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22181)
+          cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_DeleteClientInvoiceQuery)
           cmd.CommandText = procResult.ProcName
           cmd.Parameters.AddRange(parameters.ToArray)
 

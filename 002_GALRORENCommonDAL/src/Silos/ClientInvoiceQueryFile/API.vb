@@ -67,9 +67,9 @@ Public Class API
 
                 ' Ticks serve as the cache ID, so two items created in the same tick share an ID.
                 vCI.CacheItemID = DateTime.Now.Ticks
-                vCI.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22415)
-                vCI.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22415)
-                vCI.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22415)
+                vCI.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceQueryFile)
+                vCI.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceQueryFile)
+                vCI.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceQueryFile)
 
                 Dim oDALConn As New Framework.Connection
 
@@ -186,7 +186,7 @@ Public Class API
                 sqlCmd = New SqlClient.SqlCommand With {
                         .Connection = oDALConn.Conn,
                         .CommandType = System.Data.CommandType.StoredProcedure,
-                        .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22416),
+                        .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveClientInvoiceQueryFile),
                         .CommandText = ProcResult.ProcName
                     }
                 sqlCmd.Parameters.AddRange(vParams.ToArray)
@@ -255,7 +255,7 @@ Public Class API
                 With New SqlClient.SqlCommand
                     .Connection = oDALConn.Conn
                     .CommandType = System.Data.CommandType.StoredProcedure
-                    .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22414)
+                    .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteClientInvoiceQueryFile)
                     .CommandText = ProcResult.ProcName
                     .Parameters.AddRange(vParams.ToArray)
                     .ExecuteNonQuery()

@@ -79,9 +79,9 @@ Namespace Silos.ClientInvoiceQuery_List
         If item.MasterData Is Nothing Then
           ' The current time in ticks serves as the ID of the new cache entry.
           item.CacheItemID = Date.Now.Ticks
-          item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22184)
-          item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22184)
-          item.MaxRows = APSV.DataLayer.GetMaxRows(22184)
+          item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceQuery_List)
+          item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceQuery_List)
+          item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceQuery_List)
           Dim _Connection As New Connection
           Dim sqlCmd As SqlCommand
           Dim dataAdapter As New SqlDataAdapter

@@ -109,9 +109,9 @@ Namespace Silos.ClientInvoiceStatus
           With CacheItem
             ' The tick count doubles as the entry id.
             .CacheItemID = Date.Now.Ticks
-            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(21700)
-            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21700)
-            .MaxRows = APSV.DataLayer.GetMaxRows(21700)
+            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceStatus)
+            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceStatus)
+            .MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceStatus)
           End With
 
           Dim conn = New Framework.Connection()

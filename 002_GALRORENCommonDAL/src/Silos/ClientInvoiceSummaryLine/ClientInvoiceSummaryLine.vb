@@ -86,9 +86,9 @@ Namespace Silos.ClientInvoiceSummaryLine
           With CacheItem
             ' The tick count doubles as the entry id.
             .CacheItemID = Date.Now.Ticks
-            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(22208)
-            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22208)
-            .MaxRows = APSV.DataLayer.GetMaxRows(22208)
+            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceSummaryLine)
+            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceSummaryLine)
+            .MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceSummaryLine)
           End With
 
           Dim conn = New Framework.Connection()

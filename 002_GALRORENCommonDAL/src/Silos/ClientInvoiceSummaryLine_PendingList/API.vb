@@ -86,9 +86,9 @@ Public Class API
 
                 ' Ticks give each fetch its own id, which keeps the count in CacheExists at one.
                 newItem.CacheItemID = Date.Now.Ticks ''Setting the current cachedate
-                newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22300)
-                newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22300)
-                newItem.MaxRows = APSV.DataLayer.GetMaxRows(22300)
+                newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceSummaryLine_PendingList)
+                newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceSummaryLine_PendingList)
+                newItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceSummaryLine_PendingList)
 
                 Dim dbConn As New GALROREN.Common.DAL.Framework.Connection
                 Dim sqlDA As New SqlClient.SqlDataAdapter

@@ -57,9 +57,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22297)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22297)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(22297)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoiceSummaryLine_SimpleList)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoiceSummaryLine_SimpleList)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoiceSummaryLine_SimpleList)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

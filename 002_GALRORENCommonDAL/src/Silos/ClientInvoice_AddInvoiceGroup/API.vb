@@ -73,7 +73,7 @@ Public Class API
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
                     ' Uses the same ID as the web cache expiry save below.
-                    cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21836)
+                    cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessClientInvoice_AddInvoiceGroup)
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(SQLParameters.ToArray)
 

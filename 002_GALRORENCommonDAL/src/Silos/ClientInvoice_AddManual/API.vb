@@ -74,7 +74,7 @@ Public Class API
         cmd.CommandType = CommandType.StoredProcedure
         ' 22210 keys both the timeout lookup and the web cache expiry record below, so keep the
         ' two in step.
-        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22210)
+        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientInvoice_AddManual)
         cmd.CommandText = procResult.ProcName
         cmd.Parameters.AddRange(parameters.ToArray)
 

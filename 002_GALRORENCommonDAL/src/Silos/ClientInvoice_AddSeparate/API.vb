@@ -72,7 +72,7 @@ Public Class API
         cmd.CommandType = CommandType.StoredProcedure
         ' 21725 keys both the timeout lookup and the web cache expiry record below, so keep the
         ' two in step.
-        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21725)
+        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientInvoice_AddSeparate)
         cmd.CommandText = procResult.ProcName
         cmd.Parameters.AddRange(parameters.ToArray)
 

@@ -93,7 +93,7 @@ Namespace Silos.ClientInvoice_CalcTotals
                     If Not con.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(con.ConnectionError)
                     cmd.Connection = con.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(21837))
+                    cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientInvoice_CalcTotals))
                     cmd.CommandText = res.ProcName
                     cmd.Parameters.AddRange(sqlParams.ToArray)
                     ' Attached before execution so messages raised while the procedure runs are

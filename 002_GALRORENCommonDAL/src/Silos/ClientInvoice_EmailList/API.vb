@@ -75,9 +75,9 @@ Public Class API
         ' Ticks double as the cache ID. Two fetches in the same tick would share an ID.
         item.CacheItemID = Date.Now.Ticks
         ' These settings are read on each cache miss, so changed values apply to the next fetch.
-        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22298)
-        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22298)
-        item.MaxRows = APSV.DataLayer.GetMaxRows(22298)
+        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoice_EmailList)
+        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoice_EmailList)
+        item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoice_EmailList)
         Dim conn As New DAL.Framework.Connection
         Dim sqlCmd As SqlCommand
         Dim sqlAda As New SqlDataAdapter

@@ -85,7 +85,7 @@ Public Class API
         sqlCmd.Connection = conn.Conn
         sqlCmd.CommandType = CommandType.StoredProcedure
         ' Uses the same key, 22219, that is saved to DBWebCacheExpiry after a successful run.
-        sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22219)
+        sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientInvoice_InvoiceSent)
         sqlCmd.CommandText = result.ProcName
         sqlCmd.Parameters.AddRange(SQLParameters.ToArray)
 

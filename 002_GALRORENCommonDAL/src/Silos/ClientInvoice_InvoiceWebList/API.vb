@@ -93,9 +93,9 @@ Public Class API
       If thisCacheItem.MasterData Is Nothing Then
         ' The ticks of the load time become the id that CacheExists looks up.
         thisCacheItem.CacheItemID = DateTime.Now.Ticks
-        thisCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22313)
-        thisCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22313)
-        thisCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22313)
+        thisCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoice_InvoiceWebList)
+        thisCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoice_InvoiceWebList)
+        thisCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoice_InvoiceWebList)
         Dim thisConnection As New Connection
         Dim thisAdapter As New SqlDataAdapter
         Dim thisDataTable As New DataTable

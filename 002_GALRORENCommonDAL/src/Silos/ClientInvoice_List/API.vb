@@ -85,11 +85,11 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21697)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoice_List)
                 ' A caller's MaxQueryTimeoutSeconds caps the configured timeout.
                 If MaxQueryTimeoutSeconds IsNot Nothing AndAlso retObj.QueryTimeout > MaxQueryTimeoutSeconds Then retObj.QueryTimeout = MaxQueryTimeoutSeconds.Value
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21697)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(21697)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoice_List)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoice_List)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

@@ -77,7 +77,7 @@ Namespace Silos.ClientInvoice_Refresh
           cmd.CommandType = CommandType.StoredProcedure
           ' A supplied OverrideQueryTimeout takes precedence over the configured timeout for
           ' 21688.
-          cmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(21688))
+          cmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientInvoice_Refresh))
           cmd.CommandText = Result.ProcName
           cmd.Parameters.AddRange(parameters.ToArray)
 

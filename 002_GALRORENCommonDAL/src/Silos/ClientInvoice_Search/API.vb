@@ -86,9 +86,9 @@ Namespace Silos.ClientInvoice_Search
 
           result.CacheItemID = DateTime.Now.Ticks
           ' The same key selects the timeout, expiry and row limit for this search.
-          result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21702)
-          result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21702)
-          result.MaxRows = APSV.DataLayer.GetMaxRows(21702)
+          result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoice_Search)
+          result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoice_Search)
+          result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoice_Search)
 
           Dim conn As New Connection
           Dim SQLStartTimeTicks As Long

@@ -169,7 +169,7 @@ Namespace Silos.ClientInvoice_StatementApproved
           comm.Connection = conn.Conn
           comm.CommandType = System.Data.CommandType.StoredProcedure
           ' The same value 22220 is passed to DBWebCacheExpiry.Save below.
-          comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22220)
+          comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientInvoice_StatementApproved)
           comm.CommandText = returnValue.ProcName
           comm.Parameters.AddRange(paramList.ToArray)
 

@@ -79,7 +79,7 @@ Public Class API
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
 
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22551)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientInvoice_StatementCancelled)
                 cmd.CommandText = procDef.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
 

@@ -78,7 +78,7 @@ Public Class API
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
 
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22222)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientInvoice_StatementConfirmed)
                 cmd.CommandText = procDef.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
 

@@ -112,9 +112,9 @@ Namespace Silos.ClientInvoice_StatementWebList
           ' Tick-based ID; CacheExists reports true only when exactly one item has the ID.
           cacheItem.CacheItemID = Date.Now.Ticks
           ' The same key sets timeout, expiry and row limit.
-          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22314)
-          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22314)
-          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22314)
+          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoice_StatementWebList)
+          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoice_StatementWebList)
+          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoice_StatementWebList)
 
           'access the db
           Dim DBConn As New Framework.Connection()

@@ -106,9 +106,9 @@ Namespace Silos.ClientInvoice_Web
                 If cacheItem.MasterData Is Nothing Then
                     ' Ticks give each newly loaded item its ID, which CacheExists later looks up.
                     cacheItem.CacheItemID = DateTime.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22582)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22582)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22582)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientInvoice_Web)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientInvoice_Web)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientInvoice_Web)
 
                     Dim conn As New Framework.Connection
                     Dim cmd As SqlClient.SqlCommand

@@ -83,9 +83,9 @@ Namespace Silos.ClientPrice
           ' The load time in ticks becomes the ID that CacheExists looks up.
           CacheItem.CacheItemID = DateTime.Now.Ticks
           ' Timeout, expiry and row limit all come from the same settings key.
-          CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21532)
-          CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21532)
-          CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21532)
+          CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientPrice)
+          CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientPrice)
+          CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientPrice)
 
           Dim conn = New Framework.Connection
           Dim sqlComm As SqlCommand
@@ -219,7 +219,7 @@ Namespace Silos.ClientPrice
           sqlComm = New SqlCommand() With {
             .Connection = conn.Conn,
             .CommandType = CommandType.StoredProcedure,
-            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21539),
+            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveClientPrice),
             .CommandText = ProcResult.ProcName}
 
           sqlComm.Parameters.AddRange(Parameters.ToArray)
@@ -298,7 +298,7 @@ Namespace Silos.ClientPrice
           Dim sqlComm = New SqlCommand() With {
                 .Connection = conn.Conn,
                 .CommandType = CommandType.StoredProcedure,
-                .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21529),
+                .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteClientPrice),
                 .CommandText = ProcResult.ProcName}
 
           sqlComm.Parameters.AddRange(Parameters.ToArray)

@@ -78,9 +78,9 @@ Namespace Silos.ClientPriceItem
                     'The data was not found in the cache, so get it from the database
 
                     selectedItem.CacheItemID = DateTime.Now.Ticks
-                    selectedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21544)
-                    selectedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21544)
-                    selectedItem.MaxRows = APSV.DataLayer.GetMaxRows(21544)
+                    selectedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientPriceItem)
+                    selectedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientPriceItem)
+                    selectedItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientPriceItem)
 
                     Dim conn As New Framework.Connection
                     Dim sqlAdapter As New SqlClient.SqlDataAdapter
@@ -204,7 +204,7 @@ Namespace Silos.ClientPriceItem
                         Throw New Exception(conn.ConnectionError)
                     End If
 
-                    sqlCmd = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21546), .CommandText = result.ProcName}
+                    sqlCmd = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveClientPriceItem), .CommandText = result.ProcName}
                     sqlCmd.Parameters.AddRange(parameters.ToArray)
                     sqlCmd.ExecuteNonQuery()
 
@@ -269,7 +269,7 @@ Namespace Silos.ClientPriceItem
                         Throw New Exception(conn.ConnectionError)
                     End If
 
-                    sqlCmd = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21572), .CommandText = result.ProcName}
+                    sqlCmd = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteClientPriceItem), .CommandText = result.ProcName}
                     sqlCmd.Parameters.AddRange(parameters.ToArray)
                     sqlCmd.ExecuteNonQuery()
                     result.Finalise(FindCaller, logId)

@@ -87,9 +87,9 @@ Public Class API
                 'No exact data is already in cache so fetch it
                 data.CacheItemID = DateTime.Now.Ticks
                 ' All three settings are read with the same key.
-                data.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21650)
-                data.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21650)
-                data.MaxRows = APSV.DataLayer.GetMaxRows(21650)
+                data.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientPriceItem_FuturePriceCount)
+                data.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientPriceItem_FuturePriceCount)
+                data.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientPriceItem_FuturePriceCount)
 
                 Dim conn As New Framework.Connection
                 Dim sqlComm As SqlCommand

@@ -73,7 +73,7 @@ Namespace Silos.ClientPriceItem_Increment
 
           cmd.Connection = conn.Conn
           cmd.CommandType = CommandType.StoredProcedure
-          cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21651)
+          cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessClientPriceItem_Increment)
           cmd.CommandText = Execute.ProcName
           cmd.Parameters.AddRange(sqlParams.ToArray)
           AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

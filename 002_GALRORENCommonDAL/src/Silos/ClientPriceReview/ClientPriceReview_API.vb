@@ -103,9 +103,9 @@ Public Class API
 
 				' The same key drives the timeout, the cache expiry and the row limit of this
 				' query.
-				result.QueryTimeout = ApSv.DataLayer.GetQueryTimeout(21657)
-				result.CacheExpiryMins = ApSv.DataLayer.GetCacheExpiryMins(21657)
-				result.MaxRows = ApSv.DataLayer.GetMaxRows(21657)
+				result.QueryTimeout = ApSv.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetClientPriceReview)
+				result.CacheExpiryMins = ApSv.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetClientPriceReview)
+				result.MaxRows = ApSv.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetClientPriceReview)
 
 				Dim cnDB As New GALROREN.Common.DAL.Framework.Connection()
 				Dim adpt As New SqlDataAdapter()
@@ -227,7 +227,7 @@ Public Class API
 				cmd = New SqlCommand With {
 					.Connection = cnDB.Conn,
 					.CommandType = CommandType.StoredProcedure,
-					.CommandTimeout = ApSv.DataLayer.GetQueryTimeout(21658),
+					.CommandTimeout = ApSv.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveClientPriceReview),
 					.CommandText = result.ProcName
 				}
 
@@ -304,7 +304,7 @@ Public Class API
 				cmd = New SqlCommand With {
 					.Connection = cnDB.Conn,
 					.CommandType = CommandType.StoredProcedure,
-					.CommandTimeout = ApSv.DataLayer.GetQueryTimeout(21656),
+					.CommandTimeout = ApSv.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteClientPriceReview),
 					.CommandText = result.ProcName
 				}
 

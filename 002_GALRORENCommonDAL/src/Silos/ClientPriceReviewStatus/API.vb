@@ -48,9 +48,9 @@ Namespace Silos.ClientPriceReviewStatus
         ' Only the new item lacks MasterData, so this branch does the database load.
         If ci.MasterData Is Nothing Then
           ci.CacheItemID = Date.Now.Ticks
-          ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21660)
-          ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21660)
-          ci.MaxRows = APSV.DataLayer.GetMaxRows(21660)
+          ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientPriceReviewStatus)
+          ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientPriceReviewStatus)
+          ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientPriceReviewStatus)
 
           Dim conn As New Connection
           Dim cmd As SqlCommand

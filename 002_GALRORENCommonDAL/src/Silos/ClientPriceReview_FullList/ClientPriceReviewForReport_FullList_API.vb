@@ -95,9 +95,9 @@ Public Class API
 
 				' The same key drives the timeout, the cache expiry and the row limit of this
 				' query.
-				result.QueryTimeout = ApSv.DataLayer.GetQueryTimeout(21686)
-				result.CacheExpiryMins = ApSv.DataLayer.GetCacheExpiryMins(21686)
-				result.MaxRows = ApSv.DataLayer.GetMaxRows(21686)
+				result.QueryTimeout = ApSv.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientPriceReview_FullList)
+				result.CacheExpiryMins = ApSv.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientPriceReview_FullList)
+				result.MaxRows = ApSv.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientPriceReview_FullList)
 
 				Dim cnDB As New GALROREN.Common.DAL.Framework.Connection()
 				Dim adpt As New SqlDataAdapter()

@@ -120,9 +120,9 @@ Public Class API
                 Master.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row cap are read on each load, so setting changes apply to
                 ' the next fetch.
-                Master.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21659)
-                Master.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(21659)
-                Master.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(21659)
+                Master.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientPriceReview_List)
+                Master.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientPriceReview_List)
+                Master.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientPriceReview_List)
 
                 Dim connection As New DAL.Framework.Connection
 

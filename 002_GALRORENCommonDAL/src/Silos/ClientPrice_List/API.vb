@@ -127,9 +127,9 @@ Namespace Silos.ClientPrice_List
 
 					'=== Transfer latest options from disk and/or caller ==================================
 
-					resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21542)
-					resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21542)
-					resultItem.MaxRows = APSV.DataLayer.GetMaxRows(21542)
+					resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientPrice_List)
+					resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientPrice_List)
+					resultItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientPrice_List)
 
 					'=== Execute the SP ===================================================================
 

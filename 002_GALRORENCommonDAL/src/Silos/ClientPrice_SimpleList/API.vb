@@ -97,9 +97,9 @@ Public Class API
             If wCachedItem.MasterData Is Nothing Then
 
                 wCachedItem.CacheItemID = DateTime.Now.Ticks
-                wCachedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21611)
-                wCachedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21611)
-                wCachedItem.MaxRows = APSV.DataLayer.GetMaxRows(21611)
+                wCachedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientPrice_SimpleList)
+                wCachedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientPrice_SimpleList)
+                wCachedItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientPrice_SimpleList)
 
                 Dim lConn As New DAL.Framework.Connection
                 Dim cmd As SqlCommand = Nothing

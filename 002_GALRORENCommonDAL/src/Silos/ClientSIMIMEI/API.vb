@@ -104,9 +104,9 @@ Public Class API
 			' No usable cached item, so query the database and cache the result.
 			If cacheItem.MasterData Is Nothing Then
 				cacheItem.CacheItemID = DateTime.Now.Ticks
-				cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21617)
-				cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21617)
-				cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21617)
+				cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientSIMIMEI)
+				cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientSIMIMEI)
+				cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientSIMIMEI)
 
 				Dim conn = New Connection()
 				Dim da = New SqlDataAdapter()
@@ -212,7 +212,7 @@ Public Class API
 				Dim cmd As New SqlCommand With {
 					.Connection = conn.conn,
 					.CommandType = CommandType.StoredProcedure,
-					.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21665),
+					.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteClientSIMIMEI),
 					.CommandText = procResult.ProcName
 				}
 

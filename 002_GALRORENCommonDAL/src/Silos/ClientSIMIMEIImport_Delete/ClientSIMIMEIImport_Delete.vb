@@ -64,7 +64,7 @@ Namespace Silos.ClientSIMIMEIImport_Delete
 
                     cmd.Connection = cn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21613)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientSIMIMEIImport_Delete)
                     cmd.CommandText = procResult.ProcName
 
                     cmd.Parameters.AddRange(procParams.ToArray)

@@ -68,7 +68,7 @@ Namespace Silos.ClientSIMIMEIImport_DeleteInvalid
 
                     cmd.Connection = cn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21614)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientSIMIMEIImport_DeleteInvalid)
                     cmd.CommandText = procResult.ProcName
 
                     cmd.Parameters.AddRange(procParams.ToArray)

@@ -63,7 +63,7 @@ Namespace Silos.ClientSIMIMEIImport_Validate
 
                     cmd.Connection = cn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21616)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientSIMIMEIImport_Validate)
                     cmd.CommandText = procResult.ProcName
 
                     cmd.Parameters.AddRange(procParams.ToArray)

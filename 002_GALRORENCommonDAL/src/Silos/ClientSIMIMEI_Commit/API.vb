@@ -62,7 +62,7 @@ Public Class API
 
 				cmd.Connection = conn.Conn
 				cmd.CommandType = CommandType.StoredProcedure
-				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21618)
+				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientSIMIMEI_Commit)
 				cmd.CommandText = procResult.ProcName
 				cmd.Parameters.AddRange(sqlParameters.ToArray())
 

@@ -78,9 +78,9 @@ Public Class API
         sp.CacheItemID = Date.Now.Ticks 'Unique id for any given procedure execution
         ' Timeout, expiry and row limit are read only on a miss, so a cached entry keeps the
         ' values it was loaded with.
-        sp.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21612) 'This uses .NET class prop (System.Data.SqlCLient.SqlCommand.CommandTimeout) so values are in seconds
-        sp.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21612)
-        sp.MaxRows = APSV.DataLayer.GetMaxRows(21612)
+        sp.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientSIMIMEI_InvalidImport) 'This uses .NET class prop (System.Data.SqlCLient.SqlCommand.CommandTimeout) so values are in seconds
+        sp.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientSIMIMEI_InvalidImport)
+        sp.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientSIMIMEI_InvalidImport)
         conn = New GALROREN.Common.DAL.Framework.Connection
         da = New Microsoft.Data.SqlClient.SqlDataAdapter
         Data = New DataTable

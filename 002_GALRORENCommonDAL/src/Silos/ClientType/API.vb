@@ -81,9 +81,9 @@ Public Class API
                 Result.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row cap are read from config only when fetching, so a reused
                 ' item keeps the values from when it was loaded.
-                Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16137)
-                Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16137)
-                Result.MaxRows = APSV.DataLayer.GetMaxRows(16137)
+                Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClientType)
+                Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClientType)
+                Result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClientType)
 
                 Dim oConn As New DAL.Framework.Connection
                 Dim oCmd As SqlClient.SqlCommand

@@ -73,7 +73,7 @@ Namespace Silos.ClientTypeItem_IsSelected
 
                     sqlCommand.Connection = connection.Conn
                     sqlCommand.CommandType = CommandType.StoredProcedure
-                    sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21849)
+                    sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessClientTypeItem_IsSelected)
                     sqlCommand.CommandText = result.ProcName
                     sqlCommand.Parameters.AddRange(parameters.ToArray())
 

@@ -106,9 +106,9 @@ Namespace Silos.Client_DispatchToClientByDispatchLoadID
 
           _CurrentCacheItem.CacheItemID = DateTime.Now.Ticks
           ' Timeout, expiry and row cap share one key for this procedure.
-          _CurrentCacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20742)
-          _CurrentCacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20742)
-          _CurrentCacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20742)
+          _CurrentCacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClient_DispatchToClientByDispatchLoadID)
+          _CurrentCacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClient_DispatchToClientByDispatchLoadID)
+          _CurrentCacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClient_DispatchToClientByDispatchLoadID)
 
           ' Not in a Using block; the Finally below is the only place this connection is disposed.
           Dim conn As New Framework.Connection

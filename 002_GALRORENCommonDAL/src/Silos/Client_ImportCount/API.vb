@@ -106,9 +106,9 @@ Namespace Silos.Client_ImportCount
 
           _CurrentCacheItem.CacheItemID = DateTime.Now.Ticks
           ' Timeout, expiry and row cap are read with one shared key for this procedure.
-          _CurrentCacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22163)
-          _CurrentCacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22163)
-          _CurrentCacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22163)
+          _CurrentCacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClient_ImportCount)
+          _CurrentCacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClient_ImportCount)
+          _CurrentCacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClient_ImportCount)
 
           ' Not in a Using block; only the Finally below disposes this connection.
           Dim conn As New Framework.Connection

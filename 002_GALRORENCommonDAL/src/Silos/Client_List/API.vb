@@ -106,9 +106,9 @@ Public Class API
 
                 ' Ticks serve as the id that CacheExists looks up.
                 itemMatched.CacheItemID = DateTime.Now.Ticks
-                itemMatched.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16149)
-                itemMatched.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16149)
-                itemMatched.MaxRows = APSV.DataLayer.GetMaxRows(16149)
+                itemMatched.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClient_List)
+                itemMatched.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClient_List)
+                itemMatched.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClient_List)
 
                 Dim DBLayer As DAL.Framework.Connection = New DAL.Framework.Connection
                 Dim SQLCmd As Microsoft.Data.SqlClient.SqlCommand

@@ -70,7 +70,7 @@ Public Class API
 
                 procCmd.Connection = dbLayer.Conn
                 procCmd.CommandType = CommandType.StoredProcedure
-                procCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19335)
+                procCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessClient_MergeDuplicate)
                 procCmd.CommandText = result.ProcName
                 procCmd.Parameters.AddRange(SQLParams.ToArray)
                 AddHandler procCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -91,9 +91,9 @@ Namespace Silos.Client_OwnerInclIndustryList
             If cachedItem.MasterData Is Nothing Then
 
                cachedItem.CacheItemID = Date.Now.Ticks
-               cachedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20393)
-               cachedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20393)
-               cachedItem.MaxRows = APSV.DataLayer.GetMaxRows(20393)
+               cachedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClient_OwnerInclIndustryList)
+               cachedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClient_OwnerInclIndustryList)
+               cachedItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClient_OwnerInclIndustryList)
 
 
                ' add in cache item params

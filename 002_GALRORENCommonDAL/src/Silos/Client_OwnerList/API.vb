@@ -116,9 +116,9 @@ Namespace Silos.Client_OwnerList
             If cachedItem.MasterData Is Nothing Then
 
                cachedItem.CacheItemID = Date.Now.Ticks
-               cachedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16394)
-               cachedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16394)
-               cachedItem.MaxRows = APSV.DataLayer.GetMaxRows(16394)
+               cachedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClient_OwnerList)
+               cachedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClient_OwnerList)
+               cachedItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClient_OwnerList)
 
 
                ' add in cache item params

@@ -90,9 +90,9 @@ Namespace Silos.Client_Simple
                     If cacheItm.MasterData Is Nothing Then
 
                         cacheItm.CacheItemID = Date.Now.Ticks
-                        cacheItm.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20347)
-                        cacheItm.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20347)
-                        cacheItm.MaxRows = APSV.DataLayer.GetMaxRows(20347)
+                        cacheItm.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClient_Simple)
+                        cacheItm.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClient_Simple)
+                        cacheItm.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClient_Simple)
 
                         Dim conn = New Connection
 

@@ -125,9 +125,9 @@ Public Class API
             If ci.MasterData Is Nothing Then
                 ci.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row limit are read with the same key.
-                ci.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16193)
-                ci.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16193)
-                ci.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16193)
+                ci.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetClient_SimpleList)
+                ci.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetClient_SimpleList)
+                ci.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetClient_SimpleList)
 
                 Dim conn As New Framework.Connection
                 Dim cmd As SqlClient.SqlCommand

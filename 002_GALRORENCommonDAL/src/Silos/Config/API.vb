@@ -78,9 +78,9 @@ Namespace Silos.Config
                     If cacheItm.MasterData Is Nothing Then
 
                         cacheItm.CacheItemID = Date.Now.Ticks
-                        cacheItm.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16085)
-                        cacheItm.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16085)
-                        cacheItm.MaxRows = APSV.DataLayer.GetMaxRows(16085)
+                        cacheItm.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetConfig)
+                        cacheItm.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetConfig)
+                        cacheItm.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetConfig)
 
                         Dim conn = New Connection
 
@@ -216,7 +216,7 @@ Namespace Silos.Config
                     sqlSccmdUpdate = New SqlClient.SqlCommand With {
                                                 .Connection = conn.Conn,
                                                 .CommandType = CommandType.StoredProcedure,
-                                                .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16116),
+                                                .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_SaveConfig),
                                                 .CommandText = saveResult.ProcName
                                             }
 

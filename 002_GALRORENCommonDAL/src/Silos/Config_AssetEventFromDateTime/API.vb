@@ -65,7 +65,7 @@ Public Class API
 				If Not Connection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(Connection.ConnectionError)
 				cmd.Connection = Connection.Conn
 				cmd.CommandType = CommandType.StoredProcedure
-				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22592)
+				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_System_ProcessConfig_AssetEventFromDateTime)
 				cmd.CommandText = ret.ProcName
 				cmd.Parameters.AddRange(params.ToArray())
 

@@ -57,7 +57,7 @@ Namespace Silos.Config_AssetEventToDateTime
 
                     cmd.Connection = cnl.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22593)
+                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Common.DAL.Constants.Enums.DBProcData.usp_System_ProcessConfig_AssetEventToDateTime)
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(sqlParameters.ToArray)
 

@@ -83,7 +83,7 @@ Namespace Silos.Config_AzureLevelElevatedDateTime
 
                     sqlComm.Connection = dal.Conn
                     sqlComm.CommandType = Data.CommandType.StoredProcedure
-                    sqlComm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21956)
+                    sqlComm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessConfig_AzureLevelElevatedDateTime)
                     sqlComm.CommandText = proc.ProcName
                     sqlComm.Parameters.AddRange(args.ToArray())
 

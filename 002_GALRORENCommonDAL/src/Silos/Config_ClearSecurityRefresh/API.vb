@@ -56,7 +56,7 @@ Namespace Silos.Config_ClearSecurityRefresh
 
                     sqlCmd.Connection = Conn.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
-                    sqlCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16064)
+                    sqlCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_Permissions_ProcessConfig_ClearSecurityRefresh)
                     sqlCmd.CommandText = result.ProcName
                     sqlCmd.Parameters.AddRange(sqlParams.ToArray)
 

@@ -79,9 +79,9 @@ Public Class API
       ' Cached item not found. Get master data.
       If cachedResult.MasterData Is Nothing Then
         cachedResult.CacheItemID = Date.Now.Ticks
-        cachedResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21921)
-        cachedResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21921)
-        cachedResult.MaxRows = APSV.DataLayer.GetMaxRows(21921)
+        cachedResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetConfig_ConveyorMode)
+        cachedResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetConfig_ConveyorMode)
+        cachedResult.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetConfig_ConveyorMode)
         Dim conn = New GALROREN.Common.DAL.Framework.Connection
         Dim SqlCmd As SqlClient.SqlCommand        'command object
         Dim SqlAdp As New SqlClient.SqlDataAdapter    'data adapter

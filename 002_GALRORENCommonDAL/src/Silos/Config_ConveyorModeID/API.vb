@@ -92,7 +92,7 @@ Namespace Silos.Config_ConveyorModeID
                         ' tell command that the following object is a stored procedure
                         .CommandType = CommandType.StoredProcedure
                         ' to change the timeout
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21920)
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessConfig_ConveyorModeID)
                         ' give it the name of the procedure that you want it to execute
                         .CommandText = p.ProcName
                         .Parameters.AddRange(sParams.ToArray)

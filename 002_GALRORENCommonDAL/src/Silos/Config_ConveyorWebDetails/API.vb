@@ -79,9 +79,9 @@ Public Class API
       ' Cached item not found. Get master data.
       If cachedResult.MasterData Is Nothing Then
         cachedResult.CacheItemID = Date.Now.Ticks
-        cachedResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22103)
-        cachedResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22103)
-        cachedResult.MaxRows = APSV.DataLayer.GetMaxRows(22103)
+        cachedResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetConfig_ConveyorWebDetails)
+        cachedResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetConfig_ConveyorWebDetails)
+        cachedResult.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetConfig_ConveyorWebDetails)
         Dim conn = New GALROREN.Common.DAL.Framework.Connection
         Dim SqlCmd As SqlClient.SqlCommand        'command object
         Dim SqlAdp As New SqlClient.SqlDataAdapter    'data adapter

@@ -71,9 +71,9 @@ Namespace Silos.Config_Deployment
                     ' These ticks are the id that CacheExists matches against.
                     CacheItem.CacheItemID = Date.Now.Ticks
                     ' Key 19720 selects the timeout, the expiry and the row limit for this cache.
-                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19720)
-                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19720)
-                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19720)
+                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetConfig_Deployment)
+                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetConfig_Deployment)
+                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetConfig_Deployment)
 
                     Dim Conn As New Connection()
                     Dim Cmd As SqlClient.SqlCommand

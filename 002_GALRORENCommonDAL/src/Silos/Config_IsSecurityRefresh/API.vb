@@ -47,7 +47,7 @@ Namespace Silos.Config_IsSecurityRefresh
                     If Not Conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(Conn.ConnectionError)
                     Cmd.Connection = Conn.Conn
                     Cmd.CommandType = CommandType.StoredProcedure
-                    Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21278)
+                    Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessConfig_IsSecurityRefresh)
                     Cmd.CommandText = [Return].ProcName
                     Cmd.Parameters.AddRange(SQLParameters.ToArray)
                     ' The handler must be attached before the procedure runs so that low-severity

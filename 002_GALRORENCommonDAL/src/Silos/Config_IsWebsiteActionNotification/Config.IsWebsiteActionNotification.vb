@@ -61,7 +61,7 @@ Public Class API
                 'Define the command
                 cmd.Connection = conn.Conn
                 cmd.CommandType = System.Data.CommandType.StoredProcedure
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19789)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessConfig_IsWebsiteActionNotification)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(args.ToArray)
 

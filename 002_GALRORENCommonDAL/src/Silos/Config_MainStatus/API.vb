@@ -70,9 +70,9 @@ Namespace Silos.Config_MainStatus
                     result.CacheItemID = Date.Now.Ticks
                     ' The timeout, cache expiry and row limit are all read under the same key,
                     ' 22456.
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22456)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22456)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(22456)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetConfig_MainStatus)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetConfig_MainStatus)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetConfig_MainStatus)
                     Dim con As New Connection
                     Dim da As New SqlDataAdapter
                     Dim dt As New DataTable

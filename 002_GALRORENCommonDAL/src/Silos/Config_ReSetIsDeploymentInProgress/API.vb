@@ -47,7 +47,7 @@ Namespace Silos.Config_ReSetIsDeploymentInProgress
                     If Not c.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(c.ConnectionError)
                     command.Connection = c.Conn
                     command.CommandType = CommandType.StoredProcedure
-                    command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16108)
+                    command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessConfig_ReSetIsDeploymentInProgress)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray)
                     AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -75,7 +75,7 @@ Namespace Silos.Config_ReSetIsFullValbeTroClientAssetImport
                     SQLCmd.CommandType = Data.CommandType.StoredProcedure
                     ' A Nothing override falls back to the configured timeout; an override of 0
                     ' means SqlCommand waits without limit.
-                    SQLCmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(21391))
+                    SQLCmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_System_ProcessConfig_ReSetIsFullValbeTroClientAssetImport))
                     SQLCmd.CommandText = procResult.ProcName
                     SQLCmd.Parameters.AddRange(SprocParameters.ToArray)
 

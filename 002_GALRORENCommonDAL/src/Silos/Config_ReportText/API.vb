@@ -101,7 +101,7 @@ Namespace Silos.Config_ReportText
                     Dim cmd As New SqlCommand With {
                         .Connection = con.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16422),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveConfig_ReportText),
                         .CommandText = procName
                     }
                     cmd.Parameters.AddRange(paramList.ToArray)

@@ -59,9 +59,9 @@ Namespace Silos.Config_SMSAlertRecipientList
                 If item.MasterData Is Nothing Then
 
                     item.CacheItemID = Now.Ticks
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21508)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21508)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(21508)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetConfig_SMSAlertRecipientList)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetConfig_SMSAlertRecipientList)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetConfig_SMSAlertRecipientList)
 
                     Dim conn As New Connection
                     Dim com As SqlCommand

@@ -60,7 +60,7 @@ Namespace Silos.Config_SetIsDeploymentInProgress
 
                     _cmd.Connection = _con.Conn
                     _cmd.CommandType = CommandType.StoredProcedure
-                    _cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16109)
+                    _cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_System_ProcessConfig_SetIsDeploymentInProgress)
                     _cmd.CommandText = result.ProcName
 
                     _cmd.Parameters.AddRange(parameters.ToArray)

@@ -73,7 +73,7 @@ Namespace Silos.Config_SetIsFullValbeTroClientAssetImport
                         cmd.Connection = conn.Conn
                         cmd.CommandType = CommandType.StoredProcedure
                         ' A supplied override replaces the configured timeout, in seconds.
-                        cmd.CommandTimeout = If(OverrideQueryTimeout IsNot Nothing, OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(21392)) 'Tailor this value as appropriate
+                        cmd.CommandTimeout = If(OverrideQueryTimeout IsNot Nothing, OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessConfig_SetIsFullValbeTroClientAssetImport)) 'Tailor this value as appropriate
                         cmd.CommandText = proc.ProcName
                         cmd.Parameters.AddRange(params.ToArray)
 

@@ -58,9 +58,9 @@ Namespace Silos.Config_UpdateScript
                 If item.MasterData Is Nothing Then
 
                     item.CacheItemID = Now.Ticks
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21554)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21554)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(21554)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetConfig_UpdateScript)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetConfig_UpdateScript)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetConfig_UpdateScript)
 
                     Dim conn As New Connection
                     Dim com As SqlCommand

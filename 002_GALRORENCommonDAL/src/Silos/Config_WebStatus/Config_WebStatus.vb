@@ -78,9 +78,9 @@ Namespace Silos.Config_WebStatus
                 If item.MasterData Is Nothing Then
 
                     item.CacheItemID = Now.Ticks
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20866)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20866)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(20866)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetConfig_WebStatus)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetConfig_WebStatus)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetConfig_WebStatus)
 
                     Dim conn As New Connection
                     Dim com As SqlCommand

@@ -65,9 +65,9 @@ Public Class API
 
                 newCacheItem.CacheItemID = DateTime.Now.Ticks
                 ' All three settings come from the same key, 22525.
-                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22525)
-                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22525)
-                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22525)
+                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetConsignmentClient_RepatAssetDecisionInProgress)
+                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetConsignmentClient_RepatAssetDecisionInProgress)
+                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetConsignmentClient_RepatAssetDecisionInProgress)
 
                 Dim conn As New Framework.Connection
                 Dim cmd As SqlClient.SqlCommand

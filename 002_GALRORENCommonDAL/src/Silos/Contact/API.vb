@@ -70,9 +70,9 @@ Public Class API
 
                 newCacheItem.CacheItemID = DateTime.Now.Ticks
                 ' All three settings come from the same key, 16148.
-                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16148)
-                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16148)
-                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16148)
+                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetContact)
+                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetContact)
+                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetContact)
 
                 Dim conn As New Framework.Connection
                 Dim cmd As SqlClient.SqlCommand
@@ -197,7 +197,7 @@ Public Class API
                 End If
 
                 ' Timeout key 16160 is also the key recorded for web cache expiry below.
-                cmd = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16160), .CommandText = procResult.ProcName}
+                cmd = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_SaveContact), .CommandText = procResult.ProcName}
                 cmd.Parameters.AddRange(sqlParameters.ToArray)
 
                 cmd.ExecuteNonQuery()
@@ -265,7 +265,7 @@ Public Class API
                 End If
 
                 ' Timeout key 16154 is also the key recorded for web cache expiry below.
-                cmd = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16154), .CommandText = procResult.ProcName}
+                cmd = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_DeleteContact), .CommandText = procResult.ProcName}
                 cmd.Parameters.AddRange(sqlParameters.ToArray)
 
                 cmd.ExecuteNonQuery()

@@ -63,9 +63,9 @@ Namespace Silos.Contact_InvoiceRecipientList
 
                     ' The tick count becomes the cache ID that CacheExists looks up.
                     udt.CacheItemID = Date.Now.Ticks
-                    udt.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22326)
-                    udt.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22326)
-                    udt.MaxRows = APSV.DataLayer.GetMaxRows(22326)
+                    udt.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetContact_InvoiceRecipientList)
+                    udt.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetContact_InvoiceRecipientList)
+                    udt.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetContact_InvoiceRecipientList)
 
                     Dim dac As New Connection
                     Dim cmd As SqlClient.SqlCommand

@@ -104,9 +104,9 @@ Public Class API
 			If newItem.MasterData Is Nothing Then
 				With newItem
 					.CacheItemID = Date.Now.Ticks
-					.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16156)
-					.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16156)
-					.MaxRows = APSV.DataLayer.GetMaxRows(16156)
+					.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetContact_List)
+					.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetContact_List)
+					.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetContact_List)
 				End With
 
 				Dim conn As Connection = New Connection

@@ -61,9 +61,9 @@ Public Class API
 			If newItem.MasterData Is Nothing Then
 				With newItem
 					.CacheItemID = Date.Now.Ticks
-					.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20435)
-					.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20435)
-					.MaxRows = APSV.DataLayer.GetMaxRows(20435)
+					.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetContact_RepatAssetAllOwnerRecipientList)
+					.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetContact_RepatAssetAllOwnerRecipientList)
+					.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetContact_RepatAssetAllOwnerRecipientList)
 				End With
 
 				Dim conn As Connection = New Connection

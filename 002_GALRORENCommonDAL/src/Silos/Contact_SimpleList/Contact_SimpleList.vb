@@ -114,9 +114,9 @@ Namespace Silos.Contact_SimpleList
                     cacheitem.CacheItemID = Date.Now.Ticks
                     ' The same key sets the timeout, the cache lifetime and the row cap for this
                     ' list.
-                    cacheitem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22412)
-                    cacheitem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22412)
-                    cacheitem.MaxRows = APSV.DataLayer.GetMaxRows(22412)
+                    cacheitem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetContact_SimpleList)
+                    cacheitem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetContact_SimpleList)
+                    cacheitem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetContact_SimpleList)
 
                     'Initalise a new database connection
                     Dim dbConnection As New Framework.Connection

@@ -88,9 +88,9 @@ Namespace Silos.Contact_StatementApprovalContactList
                     cacheitem.CacheItemID = Date.Now.Ticks
                     ' The same key sets the timeout, the cache lifetime and the row cap for this
                     ' list.
-                    cacheitem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22250)
-                    cacheitem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22250)
-                    cacheitem.MaxRows = APSV.DataLayer.GetMaxRows(22250)
+                    cacheitem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetContact_StatementApprovalContactList)
+                    cacheitem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetContact_StatementApprovalContactList)
+                    cacheitem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetContact_StatementApprovalContactList)
 
                     'Initalise a new database connection
                     Dim dbConnection As New Framework.Connection

@@ -72,9 +72,9 @@ Public Class API
 				'Cached queryresult does not exist, create cache item then execute proc
 				vCacheItem.CacheItemID = Date.Now.Ticks
 				' The same key feeds timeout, cache expiry and row cap.
-				vCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21925)
-				vCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21925)
-				vCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21925)
+				vCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetConveyorAsset)
+				vCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetConveyorAsset)
+				vCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetConveyorAsset)
 				Dim Conn As New Connection
 				Dim SQLComm As SqlClient.SqlCommand
 				Dim SQLDA As New SqlClient.SqlDataAdapter()

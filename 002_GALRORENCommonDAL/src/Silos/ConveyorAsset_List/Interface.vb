@@ -56,9 +56,9 @@ Public Class API
 			If vCacheItem.MasterData Is Nothing Then
 				'Cached queryresult does not exist, create cache item then execute proc
 				vCacheItem.CacheItemID = Date.Now.Ticks
-				vCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21926)
-				vCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21926)
-				vCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21926)
+				vCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetConveyorAsset_List)
+				vCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetConveyorAsset_List)
+				vCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetConveyorAsset_List)
 				Dim Conn As New Connection
 				Dim SQLComm As SqlClient.SqlCommand
 				Dim SQLDA As New SqlClient.SqlDataAdapter()

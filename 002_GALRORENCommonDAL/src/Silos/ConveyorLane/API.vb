@@ -73,9 +73,9 @@ Public Class API
 			If ci.MasterData Is Nothing Then
 				' The current time in ticks becomes the ID that CacheExists looks up.
 				ci.CacheItemID = Date.Now.Ticks
-				ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21890)
-				ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21890)
-				ci.MaxRows = APSV.DataLayer.GetMaxRows(21890)
+				ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetConveyorLane)
+				ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetConveyorLane)
+				ci.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetConveyorLane)
 
 				Dim oConnection As Connection = New Connection()
 				Dim oCommand As SqlCommand
@@ -198,7 +198,7 @@ Public Class API
 				oCommand = New SqlCommand
 				oCommand.Connection = oConnection.Conn
 				oCommand.CommandType = CommandType.StoredProcedure
-				oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21928)
+				oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveConveyorLane)
 				oCommand.CommandText = pr.ProcName
 				oCommand.Parameters.AddRange(Parameters.ToArray)
 

@@ -59,9 +59,9 @@ Public Class API
         'DAL CORRELATION ID
         result.CacheItemID = Now.Ticks
         ' Timeout, expiry minutes and row cap all come from the settings for proc ID 21912.
-        result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(ProcID:=21912)
-        result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(ProcID:=21912)
-        result.MaxRows = APSV.DataLayer.GetMaxRows(ProcID:=21912)
+        result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(ProcID:=Constants.Enums.DBProcData.usp_GetConveyorLaneOwnerClient)
+        result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(ProcID:=Constants.Enums.DBProcData.usp_GetConveyorLaneOwnerClient)
+        result.MaxRows = APSV.DataLayer.GetMaxRows(ProcID:=Constants.Enums.DBProcData.usp_GetConveyorLaneOwnerClient)
 
         'USING MICROSOFT.DATA.SQLCLIENT FOR DATABASE HITS
         Dim dbConnection As New Connection
@@ -174,7 +174,7 @@ Public Class API
           Throw New Exception(dbConnection.ConnectionError)
         End If
 
-        sqlComm = New SqlClient.SqlCommand With {.Connection = dbConnection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(ProcID:=21900), .CommandText = result.ProcName}
+        sqlComm = New SqlClient.SqlCommand With {.Connection = dbConnection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(ProcID:=Constants.Enums.DBProcData.usp_SaveConveyorLaneOwnerClient), .CommandText = result.ProcName}
         sqlComm.Parameters.AddRange(paramList.ToArray)
 
         sqlComm.ExecuteNonQuery()
@@ -235,7 +235,7 @@ Public Class API
           Throw New Exception(dbConnection.ConnectionError)
         End If
 
-        Dim sqlComm As New SqlClient.SqlCommand With {.Connection = dbConnection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(ProcID:=21913), .CommandText = result.ProcName}
+        Dim sqlComm As New SqlClient.SqlCommand With {.Connection = dbConnection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(ProcID:=Constants.Enums.DBProcData.usp_DeleteConveyorLaneOwnerClient), .CommandText = result.ProcName}
         sqlComm.Parameters.AddRange(paramList.ToArray)
 
         sqlComm.ExecuteNonQuery()

@@ -102,7 +102,7 @@ Public Class API
 
 				oCommand.Connection = oConnection.Conn
 				oCommand.CommandType = CommandType.StoredProcedure
-				oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21906)
+				oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessConveyorLane_ByAssetSerialNo)
 				oCommand.CommandText = pr.ProcName
 				oCommand.Parameters.AddRange(params.ToArray)
 

@@ -100,9 +100,9 @@ Public Class API
       If CacheItemLocal.MasterData Is Nothing Then
         CacheItemLocal.CacheItemID = DateTime.Now.Ticks
         ' Timeout, expiry and row limit are all read with the same key.
-        CacheItemLocal.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21929)
-        CacheItemLocal.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21929)
-        CacheItemLocal.MaxRows = APSV.DataLayer.GetMaxRows(21929)
+        CacheItemLocal.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetConveyorLane_List)
+        CacheItemLocal.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetConveyorLane_List)
+        CacheItemLocal.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetConveyorLane_List)
 
         Dim DB = New GALROREN.Common.DAL.Framework.Connection()
         Dim SQLCmd As SqlCommand

@@ -108,9 +108,9 @@ Public Class API
       If CacheItemLocal.MasterData Is Nothing Then
         CacheItemLocal.CacheItemID = DateTime.Now.Ticks
         ' Timeout, expiry and row limit are all read with the same key.
-        CacheItemLocal.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21919)
-        CacheItemLocal.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21919)
-        CacheItemLocal.MaxRows = APSV.DataLayer.GetMaxRows(21919)
+        CacheItemLocal.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetConveyorMode)
+        CacheItemLocal.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetConveyorMode)
+        CacheItemLocal.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetConveyorMode)
 
         Dim DB = New GALROREN.Common.DAL.Framework.Connection()
         Dim SQLCmd As SqlCommand

@@ -81,9 +81,9 @@ Public Class API
                 cacheEntry.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row limit are all read under key 21915, so they stay
                 ' consistent for this proc.
-                cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21915)
-                cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21915)
-                cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(21915)
+                cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetConveyorOutput)
+                cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetConveyorOutput)
+                cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetConveyorOutput)
 
                 'create datalayer objects
                 Dim conn As Connection = New Connection
@@ -217,7 +217,7 @@ Public Class API
                 comm = New SqlCommand With {
                     .Connection = conn.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21916),
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_SaveConveyorOutput),
                     .CommandText = result.ProcName
                 }
 

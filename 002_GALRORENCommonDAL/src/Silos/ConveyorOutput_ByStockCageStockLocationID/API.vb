@@ -76,9 +76,9 @@ Public Class API
                 'set up cache item
                 cacheEntry.CacheItemID = Date.Now.Ticks
                 ' All three settings use key 22081, which differs from the ConveyorOutput keys.
-                cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22081)
-                cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22081)
-                cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(22081)
+                cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetConveyorOutput_ByStockCageStockLocationID)
+                cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetConveyorOutput_ByStockCageStockLocationID)
+                cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetConveyorOutput_ByStockCageStockLocationID)
 
                 'create datalayer objects
                 Dim conn As Connection = New Connection

@@ -68,7 +68,7 @@ Namespace Silos.ConveyorOutput_Refresh
 						cmd.CommandType = CommandType.StoredProcedure
 						' A caller-supplied timeout takes precedence. Passing Nothing uses the
 						' configured timeout for this procedure.
-						cmd.CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(21893))
+						cmd.CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessConveyorOutput_Refresh))
 						cmd.CommandText = Execute.ProcName
 						cmd.Parameters.AddRange(parameters.ToArray())
 

@@ -69,9 +69,9 @@ Namespace Silos.ConveyorOutput_StockCageStockLocationName
 					' The load time in ticks becomes the item's id. Callers compare it through
 					' CacheExists to detect that the item was replaced.
 					result.CacheItemID = Now.Ticks
-					result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21922)
-					result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(21922)
-					result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(21922)
+					result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetConveyorOutput_StockCageStockLocationName)
+					result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetConveyorOutput_StockCageStockLocationName)
+					result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetConveyorOutput_StockCageStockLocationName)
 					Dim conn As New Connection
 					Dim command As SqlClient.SqlCommand
 					Dim adapter As New SqlClient.SqlDataAdapter

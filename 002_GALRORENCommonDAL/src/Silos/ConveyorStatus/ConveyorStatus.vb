@@ -57,9 +57,9 @@ Namespace Silos.ConveyorStatus
 					' The load time in ticks becomes the id that callers check through
 					' CacheExists.
 					result.CacheItemID = Now.Ticks
-					result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21927)
-					result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(21927)
-					result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(21927)
+					result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetConveyorStatus)
+					result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetConveyorStatus)
+					result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetConveyorStatus)
 					Dim conn As New Connection
 					Dim command As SqlClient.SqlCommand
 					Dim adapter As New SqlClient.SqlDataAdapter

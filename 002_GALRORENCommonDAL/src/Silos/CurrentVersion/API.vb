@@ -66,9 +66,9 @@ Public Class API
 				thisInstance.CacheItemID = DateTime.Now.Ticks
 				' Timeout, expiry and row cap are read on every load, so setting changes apply to
 				' the next fetch.
-				thisInstance.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16087)
-				thisInstance.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16087)
-				thisInstance.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16087)
+				thisInstance.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetCurrentVersion)
+				thisInstance.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetCurrentVersion)
+				thisInstance.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetCurrentVersion)
 
 				Dim _dbConn As New Framework.Connection
 				Dim _cmd As SqlClient.SqlCommand
@@ -197,7 +197,7 @@ Public Class API
 				_cmd = New SqlClient.SqlCommand With {
 						.Connection = _dbConn.Conn,
 						.CommandType = CommandType.StoredProcedure,
-						.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16117),
+						.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_SaveCurrentVersion),
 						.CommandText = item.ProcName
 					}
 

@@ -62,9 +62,9 @@ Public Class API
             'Populate Cache if CacheItem Empty
             If currentItem.MasterData Is Nothing Then
                 currentItem.CacheItemID = Date.Now.Ticks
-                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16051)
-                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16051)
-                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(16051)
+                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBMenuSection)
+                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBMenuSection)
+                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBMenuSection)
 
                 Dim connection As New Framework.Connection
                 Dim startTicks As Long = Date.Now.Ticks

@@ -60,9 +60,9 @@ Public Class API
             'Populate Cache if CacheItem Empty
             If currentItem.MasterData Is Nothing Then
                 currentItem.CacheItemID = Date.Now.Ticks
-                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18521)
-                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18521)
-                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(18521)
+                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetDBProcData)
+                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetDBProcData)
+                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetDBProcData)
 
                 Dim connection As New Framework.Connection
                 Dim startTicks As Long = Date.Now.Ticks

@@ -83,9 +83,9 @@ Namespace Silos.DBSchedule
             ' Create a new cache Item tied to the supplied parameter
             currentItem.CacheItemID = Date.Now.Ticks
             ' The same identifier is used for the timeout, the expiry and the row cap.
-            currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16089)
-            currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16089)
-            currentItem.MaxRows = APSV.DataLayer.GetMaxRows(16089)
+            currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetDBSchedule)
+            currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetDBSchedule)
+            currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetDBSchedule)
 
             ' Execute stored procedure with the supplied parameters
             Dim conn As New Connection

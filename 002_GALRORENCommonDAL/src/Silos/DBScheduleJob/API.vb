@@ -70,9 +70,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16090)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16090)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(16090)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetDBScheduleJob)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetDBScheduleJob)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetDBScheduleJob)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

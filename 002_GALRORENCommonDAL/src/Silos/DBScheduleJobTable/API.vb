@@ -55,9 +55,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16092)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16092)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(16092)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetDBScheduleJobTable)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetDBScheduleJobTable)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetDBScheduleJobTable)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

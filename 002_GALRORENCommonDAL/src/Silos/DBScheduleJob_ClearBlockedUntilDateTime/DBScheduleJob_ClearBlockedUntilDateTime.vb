@@ -57,7 +57,7 @@ Namespace Silos.DBScheduleJob_ClearBlockedUntilDateTime
                     End If
                     DBProcCmd.Connection = DBAccess.Conn
                     DBProcCmd.CommandType = CommandType.StoredProcedure
-                    DBProcCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20880)
+                    DBProcCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessDBScheduleJob_ClearBlockedUntilDateTime)
                     DBProcCmd.CommandText = _result.ProcName
                     DBProcCmd.Parameters.AddRange(_parameters.ToArray)
                     AddHandler DBProcCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

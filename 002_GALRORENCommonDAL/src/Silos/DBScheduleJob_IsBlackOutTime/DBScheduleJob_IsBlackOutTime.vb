@@ -69,9 +69,9 @@ Namespace Silos.DBScheduleJob_IsBlackOutTime
                 If _result.MasterData Is Nothing Then
                     ' The id is tick-based, so calls within a single tick get equal ids.
                     _result.CacheItemID = DateTime.Now.Ticks
-                    _result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21589)
-                    _result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21589)
-                    _result.MaxRows = APSV.DataLayer.GetMaxRows(21589)
+                    _result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetDBScheduleJob_IsBlackOutTime)
+                    _result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetDBScheduleJob_IsBlackOutTime)
+                    _result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetDBScheduleJob_IsBlackOutTime)
                     Dim DBAccess As New Framework.Connection
                     Dim _DBProcCmd As SqlClient.SqlCommand
                     Dim _dba As New SqlClient.SqlDataAdapter

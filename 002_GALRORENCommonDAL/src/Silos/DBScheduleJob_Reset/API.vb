@@ -62,7 +62,7 @@ Public Class API
                 sqlCommand.Connection = sqlConnection.Conn
 
                 sqlCommand.CommandType = CommandType.StoredProcedure
-                sqlCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16112)
+                sqlCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessDBScheduleJob_Reset)
                 sqlCommand.CommandText = proc.ProcName
 
                 ' SP PARAMS 1-N

@@ -77,11 +77,11 @@ Public Class API
                 ' would then return False for it.
                 cacheItem.CacheItemID = Date.Now.Ticks
 
-                cacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16091)
+                cacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetDBScheduleJob_TaskList)
 
-                cacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16091)
+                cacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetDBScheduleJob_TaskList)
 
-                cacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(16091)
+                cacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetDBScheduleJob_TaskList)
 
                 Dim Connection As New Framework.Connection
                 Dim sqlCommand As SqlClient.SqlCommand

@@ -57,7 +57,7 @@ Public Class API
                 End If
                 oSQLCmd.Connection = oConnection.Conn
                 oSQLCmd.CommandType = CommandType.StoredProcedure
-                oSQLCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16110)
+                oSQLCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessDBSchedule_Cancel)
                 oSQLCmd.CommandText = oProcResult.ProcName
                 oSQLCmd.Parameters.AddRange(ParameterList.ToArray)
                 ' The handler is attached before the procedure runs so its PRINT/info messages are

@@ -57,7 +57,7 @@ Public Class API
                 End If
                 oSQLCmd.Connection = oConnection.Conn
                 oSQLCmd.CommandType = CommandType.StoredProcedure
-                oSQLCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16111)
+                oSQLCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessDBSchedule_Immediate)
                 oSQLCmd.CommandText = oProcResult.ProcName
                 oSQLCmd.Parameters.AddRange(ParameterList.ToArray)
                 ' Attached before ExecuteNonQuery so info messages raised by the procedure are

@@ -72,11 +72,11 @@ Public Class API
                 ' Ticks give the id. Two loads in one tick would share it.
                 cacheItem.CacheItemID = Date.Now.Ticks
 
-                cacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16093)
+                cacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetDBScheduler)
 
-                cacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16093)
+                cacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetDBScheduler)
 
-                cacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(16093)
+                cacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetDBScheduler)
 
                 Dim Connection As New Framework.Connection
                 Dim sqlCommand As SqlClient.SqlCommand

@@ -69,9 +69,9 @@ Namespace Silos.DBScheduler_List
             ' Create a new cache Item tied to the supplied parameter
             currentItem.CacheItemID = Date.Now.Ticks
             ' All three settings are read with the same identifier.
-            currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16094)
-            currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16094)
-            currentItem.MaxRows = APSV.DataLayer.GetMaxRows(16094)
+            currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetDBScheduler_List)
+            currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetDBScheduler_List)
+            currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetDBScheduler_List)
 
             ' Execute stored procedure with no parameters
             Dim conn As New Connection

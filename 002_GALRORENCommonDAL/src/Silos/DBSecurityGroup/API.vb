@@ -62,9 +62,9 @@ Public Class API
             'If any item exists with identical parameters, we'll use it instead of re-querying the DB
             If ci.MasterData Is Nothing Then
                 ci.CacheItemID = DateTime.Now.Ticks
-                ci.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16052)
-                ci.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16052)
-                ci.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16052)
+                ci.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBSecurityGroup)
+                ci.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBSecurityGroup)
+                ci.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBSecurityGroup)
                 Dim oConnection As New Framework.Connection
                 Dim oSQLCmd As SqlCommand
                 Dim oSQLDataAdapter As New SqlDataAdapter

@@ -57,9 +57,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16053)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16053)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(16053)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_GetDBUser)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_Permissions_GetDBUser)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_Permissions_GetDBUser)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand
@@ -164,7 +164,7 @@ Public Class API
                 End If
                 comm.Connection = conn.Conn
                 comm.CommandType = CommandType.StoredProcedure
-                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16078)
+                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_SaveDBUser)
                 comm.CommandText = r.ProcName
                 comm.Parameters.AddRange(args.ToArray)
 
@@ -223,7 +223,7 @@ Public Class API
                 End If
                 comm.Connection = conn.Conn
                 comm.CommandType = CommandType.StoredProcedure
-                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16049)
+                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_DeleteDBUser)
                 comm.CommandText = r.ProcName
                 comm.Parameters.AddRange(args.ToArray)
 

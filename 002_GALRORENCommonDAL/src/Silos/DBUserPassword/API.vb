@@ -86,7 +86,7 @@ Public Class API
             Dim command As New SqlCommand
             command.Connection = conn.Conn
             command.CommandType = CommandType.StoredProcedure
-            command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18257)
+            command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_SaveDBUserPassword)
             command.CommandText = result.ProcName
             command.Parameters.AddRange(parameters.ToArray)
             command.ExecuteNonQuery()

@@ -62,7 +62,7 @@ Public Class API
         SQLCommand.Connection = conn.Conn
         SQLCommand.CommandType = CommandType.StoredProcedure
         ' The timeout key is the same one later passed to DBWebCacheExpiry.Save.
-        SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21358)
+        SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessDBUserPassword_IsCurrent)
         SQLCommand.CommandText = result.ProcName
         SQLCommand.Parameters.AddRange(SQLParameters.ToArray)
 

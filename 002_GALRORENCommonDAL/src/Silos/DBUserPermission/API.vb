@@ -82,10 +82,10 @@ Public Class API
       If dataCacheItem.MasterData Is Nothing Then
 
         dataCacheItem.CacheItemID = Date.Now.Ticks
-        dataCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16055)
-        dataCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16055)
+        dataCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUserPermission)
+        dataCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUserPermission)
         ' Timeout, expiry and row cap all come from the same key.
-        dataCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16055)
+        dataCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUserPermission)
 
         Dim conn As New Framework.Connection
 

@@ -72,9 +72,9 @@ Public Class API
                 ' The creation time in ticks becomes the ID that CacheExists looks up.
                 retObj.CacheItemID = Date.Now.Ticks
                 ' The same key 16056 selects the timeout, the cache lifetime and the row cap.
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16056)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16056)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(16056)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_GetDBUserRole)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_Permissions_GetDBUserRole)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_Permissions_GetDBUserRole)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlClient.SqlCommand
@@ -175,7 +175,7 @@ Public Class API
                 End If
                 comm = New SqlClient.SqlCommand With {.Connection = conn.Conn,
                                                       .CommandType = CommandType.StoredProcedure,
-                                                      .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16079),
+                                                      .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_SaveDBUserRole),
                                                       .CommandText = r.ProcName}
                 comm.Parameters.AddRange(args.ToArray)
 
@@ -235,7 +235,7 @@ Public Class API
                 End If
                 Dim comm As New SqlClient.SqlCommand With {.Connection = conn.Conn,
                                                            .CommandType = CommandType.StoredProcedure,
-                                                           .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16050),
+                                                           .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_DeleteDBUserRole),
                                                            .CommandText = r.ProcName}
                 comm.Parameters.AddRange(args.ToArray)
 

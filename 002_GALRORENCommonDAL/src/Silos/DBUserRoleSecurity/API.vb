@@ -89,9 +89,9 @@ Namespace Silos.DBUserRoleSecurity
                     item.CacheItemID = Date.Now.Ticks
 
                     ' get cache settings
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16057)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16057)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(16057)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_GetDBUserRoleSecurity)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_Permissions_GetDBUserRoleSecurity)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_Permissions_GetDBUserRoleSecurity)
 
                     ' we need to load this item
                     Dim objConn As New Connection()
@@ -230,7 +230,7 @@ Namespace Silos.DBUserRoleSecurity
                     objComm = New SqlCommand With {
                         .Connection = objConn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16080),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_SaveDBUserRoleSecurity),
                         .CommandText = objResult.ProcName
                     }
 

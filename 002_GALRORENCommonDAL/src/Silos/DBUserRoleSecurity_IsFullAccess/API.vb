@@ -58,9 +58,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18026)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18026)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(18026)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRoleSecurity_IsFullAccess)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRoleSecurity_IsFullAccess)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRoleSecurity_IsFullAccess)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

@@ -55,9 +55,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17437)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17437)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(17437)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRoleSecurity_List)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRoleSecurity_List)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRoleSecurity_List)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

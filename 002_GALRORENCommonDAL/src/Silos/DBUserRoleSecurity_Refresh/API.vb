@@ -54,7 +54,7 @@ Public Class API
                 End If
                 comm.Connection = conn.Conn
                 comm.CommandType = CommandType.StoredProcedure
-                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18256)
+                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_ProcessDBUserRoleSecurity_Refresh)
                 comm.CommandText = r.ProcName
                 comm.Parameters.AddRange(args.ToArray)
 

@@ -69,9 +69,9 @@ Namespace Silos.DBUserRole_InvalidSQLRole
                     CacheItemInstance.CacheItemID = DateTime.Now.Ticks
                     ' Timeout, expiry and row limit are all read from the data layer under the
                     ' same key.
-                    CacheItemInstance.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21625)
-                    CacheItemInstance.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21625)
-                    CacheItemInstance.MaxRows = APSV.DataLayer.GetMaxRows(21625)
+                    CacheItemInstance.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRole_InvalidSQLRole)
+                    CacheItemInstance.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRole_InvalidSQLRole)
+                    CacheItemInstance.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRole_InvalidSQLRole)
 
                     Dim DBConnection As New DAL.Framework.Connection
                     Dim Cmd As SqlCommand

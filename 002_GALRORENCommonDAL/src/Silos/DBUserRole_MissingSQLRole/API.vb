@@ -69,9 +69,9 @@ Namespace Silos.DBUserRole_MissingSQLRole
                     CacheItemInstance.CacheItemID = DateTime.Now.Ticks
                     ' Timeout, expiry and row limit are all read from the data layer under the
                     ' same key.
-                    CacheItemInstance.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21626)
-                    CacheItemInstance.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21626)
-                    CacheItemInstance.MaxRows = APSV.DataLayer.GetMaxRows(21626)
+                    CacheItemInstance.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRole_MissingSQLRole)
+                    CacheItemInstance.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRole_MissingSQLRole)
+                    CacheItemInstance.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUserRole_MissingSQLRole)
 
                     Dim DBConnection As New DAL.Framework.Connection
                     Dim Cmd As SqlCommand

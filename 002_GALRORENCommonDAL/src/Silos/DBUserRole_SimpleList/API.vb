@@ -57,9 +57,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16707)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16707)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(16707)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDBUserRole_SimpleList)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDBUserRole_SimpleList)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDBUserRole_SimpleList)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

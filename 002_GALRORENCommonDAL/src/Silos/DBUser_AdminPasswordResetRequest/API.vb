@@ -83,7 +83,7 @@ Public Class API
                 oCmd.CommandType = CommandType.StoredProcedure
                 ' Uses the same key as the DBWebCacheExpiry.Save call below, so change both
                 ' together.
-                oCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22068)
+                oCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_ProcessDBUser_AdminPasswordResetRequest)
                 oCmd.CommandText = ReturnObject.ProcName
                 oCmd.Parameters.AddRange(ProcParams.ToArray())
 

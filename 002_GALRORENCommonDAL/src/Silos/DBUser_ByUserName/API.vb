@@ -87,9 +87,9 @@ Namespace Silos.DBUser_ByUserName
                     ' Tick-based id; CacheExists relies on it being unique within the list.
                     Result.CacheItemID = DateTime.Now.Ticks
                     'setup params
-                    Result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(17108)
-                    Result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(17108)
-                    Result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(17108)
+                    Result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_ByUserName)
+                    Result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_ByUserName)
+                    Result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_ByUserName)
 
                     Dim DBConnection As New DAL.Framework.Connection
                     Dim TblCmd As SqlClient.SqlCommand

@@ -120,7 +120,7 @@ Namespace Silos.DBUser_CheckPassword
 
                     SqlCmd.Connection = DBConnection.Conn
                     SqlCmd.CommandType = CommandType.StoredProcedure
-                    SqlCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(18246)
+                    SqlCmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessDBUser_CheckPassword)
                     SqlCmd.CommandText = Result.ProcName
 
                     SqlCmd.Parameters.AddRange(SQLParameters.ToArray)

@@ -60,7 +60,7 @@ Namespace Silos.DBUser_ClearPasswordReset
 					' Set up the command object to run the process
 					cmd.Connection = conn.Conn
 					cmd.CommandType = CommandType.StoredProcedure
-					cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21279)
+					cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_System_ProcessDBUser_ClearPasswordReset)
 					cmd.CommandText = proc.ProcName
 					cmd.Parameters.AddRange(params.ToArray)
 #Region "Info Messages"

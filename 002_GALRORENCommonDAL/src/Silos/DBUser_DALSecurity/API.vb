@@ -59,9 +59,9 @@ Public Class API
                 ' Ticks serve as the id that CacheExists looks up. Two loads in the same tick
                 ' would share an id.
                 resultItem.CacheItemID = Date.Now.Ticks
-                resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22455)
-                resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22455)
-                resultItem.MaxRows = APSV.DataLayer.GetMaxRows(22455)
+                resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_DALSecurity)
+                resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_DALSecurity)
+                resultItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_DALSecurity)
 
                 Dim dbConnection As New Connection
                 Dim sqlCmd As SqlCommand

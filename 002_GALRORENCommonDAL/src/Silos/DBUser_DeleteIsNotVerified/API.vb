@@ -50,7 +50,7 @@ Public Class API
                 sqlCmd.CommandType = CommandType.StoredProcedure
                 ' HasValue is tested rather than the value, so an override of 0 is used. For
                 ' SqlCommand, 0 means no time limit.
-                sqlCmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(21267))
+                sqlCmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_Permissions_ProcessDBUser_DeleteIsNotVerified))
                 sqlCmd.CommandText = procRes.ProcName
                 sqlCmd.Parameters.AddRange(sqlParameters.ToArray)
 

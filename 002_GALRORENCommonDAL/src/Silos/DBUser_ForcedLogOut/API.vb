@@ -81,9 +81,9 @@ Public Class API
         cacheItem.CacheItemID = Date.Now.Ticks
         ' Timeout, expiry and row limit are read on every datacall, so a settings change applies
         ' from the next cache miss.
-        cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18242)
-        cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18242)
-        cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(18242)
+        cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_ForcedLogOut)
+        cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_ForcedLogOut)
+        cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_ForcedLogOut)
         
         Dim connection As New Framework.Connection
         Dim cmd As SqlCommand

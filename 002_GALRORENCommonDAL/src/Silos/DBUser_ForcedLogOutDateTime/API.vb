@@ -60,7 +60,7 @@ Public Class API
                 End If
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
-                cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18247)
+                cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessDBUser_ForcedLogOutDateTime)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -80,9 +80,9 @@ Public Class API
         cacheItem.CacheItemID = Date.Now.Ticks
         ' Timeout, expiry and row limit are read on every datacall, so a settings change applies
         ' from the next cache miss.
-        cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21264)
-        cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21264)
-        cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21264)
+        cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_IsAllPasswordResetEmailPending)
+        cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_IsAllPasswordResetEmailPending)
+        cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_IsAllPasswordResetEmailPending)
         
         Dim connection As New Framework.Connection
         Dim cmd As Microsoft.Data.SqlClient.SqlCommand

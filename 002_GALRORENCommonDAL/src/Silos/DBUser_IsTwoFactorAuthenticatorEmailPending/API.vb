@@ -80,9 +80,9 @@ Public Class API
         cacheItem.CacheItemID = Date.Now.Ticks
         ' Timeout, expiry and row limit are read on every datacall, so a settings change applies
         ' from the next cache miss.
-        cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21736)
-        cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21736)
-        cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21736)
+        cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_IsTwoFactorAuthenticatorEmailPending)
+        cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_IsTwoFactorAuthenticatorEmailPending)
+        cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_IsTwoFactorAuthenticatorEmailPending)
         
         Dim connection As New Framework.Connection
         Dim cmd As Microsoft.Data.SqlClient.SqlCommand

@@ -55,9 +55,9 @@ Public Class API
 			If result.MasterData Is Nothing Then
 
 				result.CacheItemID = Date.Now.Ticks
-				result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21266)
-				result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21266)
-				result.MaxRows = APSV.DataLayer.GetMaxRows(21266)
+				result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_IsVerifyEmailPending)
+				result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_IsVerifyEmailPending)
+				result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_IsVerifyEmailPending)
 
 				Dim deferredConnection As New Framework.Connection
 				Dim cmd As SqlCommand

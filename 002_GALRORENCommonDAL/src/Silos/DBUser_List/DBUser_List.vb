@@ -75,9 +75,9 @@ Public Class API
 			If result.MasterData Is Nothing Then
 
 				result.CacheItemID = Date.Now.Ticks
-				result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17107)
-				result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17107)
-				result.MaxRows = APSV.DataLayer.GetMaxRows(17107)
+				result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_List)
+				result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_List)
+				result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_List)
 
 				Dim deferredConnection As New Framework.Connection
 				Dim cmd As SqlCommand

@@ -66,9 +66,9 @@ Namespace Silos.DBUser_Options
         ' No cached match, so the new item built above is loaded from the database.
         If cacheItem.MasterData Is Nothing Then
           cacheItem.CacheItemID = DateTime.Now.Ticks
-          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22423)
-          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22423)
-          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22423)
+          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_Options)
+          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_Options)
+          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_Options)
 
           Dim conn As New Connection
           Dim cmd As SqlCommand
@@ -152,7 +152,7 @@ Namespace Silos.DBUser_Options
           cmd = New SqlCommand With {
             .Connection = conn.Conn,
             .CommandType = CommandType.StoredProcedure,
-            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16568),
+            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_SaveDBUser_Options),
             .CommandText = procResult.ProcName
           }
           cmd.Parameters.AddRange(paras.ToArray)

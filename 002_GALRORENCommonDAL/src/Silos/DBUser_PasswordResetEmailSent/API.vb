@@ -65,7 +65,7 @@ Public Class API
 				Else
 					cmd.Connection = conn.Conn
 					cmd.CommandType = CommandType.StoredProcedure
-					cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18250)
+					cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessDBUser_PasswordResetEmailSent)
 					cmd.CommandText = procResult.ProcName
 					cmd.Parameters.AddRange(params.ToArray())
 

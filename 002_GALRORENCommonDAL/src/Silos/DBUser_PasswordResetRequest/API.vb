@@ -82,7 +82,7 @@ Public Class API
                 cmd.Connection = procConnection.Conn
 
                 cmd.CommandType = Global.System.Data.CommandType.StoredProcedure
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21268)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_Permissions_ProcessDBUser_PasswordResetRequest)
                 cmd.CommandText = Result.ProcName
                 cmd.Parameters.AddRange(procParams.ToArray)
 

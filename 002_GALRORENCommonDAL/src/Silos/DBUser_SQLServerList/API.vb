@@ -68,9 +68,9 @@ Namespace Silos.DBUser_SQLServerList
                 Next
                 If resultCacheItem.MasterData Is Nothing Then
                     resultCacheItem.CacheItemID = Date.Now.Ticks
-                    resultCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21056)
-                    resultCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21056)
-                    resultCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21056)
+                    resultCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_SQLServerList)
+                    resultCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_SQLServerList)
+                    resultCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetDBUser_SQLServerList)
                     'Results of query
                     Dim conn As Framework.Connection = New Framework.Connection
                     Dim cmdSelect As SqlCommand

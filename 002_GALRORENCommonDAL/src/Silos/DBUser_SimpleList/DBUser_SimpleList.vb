@@ -196,9 +196,9 @@ Namespace Silos.DBUser_SimpleList
 				' No cache entry matched, so the data is fetched from the database.
 				If Item.MasterData Is Nothing Then
 					Item.CacheItemID = DateTime.Now.Ticks
-					Item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19055)
-					Item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19055)
-					Item.MaxRows = APSV.DataLayer.GetMaxRows(19055)
+					Item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDBUser_SimpleList)
+					Item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDBUser_SimpleList)
+					Item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDBUser_SimpleList)
 					Dim conn As New Connection
 					Dim Proc As SqlClient.SqlCommand
 					Dim da As New SqlClient.SqlDataAdapter

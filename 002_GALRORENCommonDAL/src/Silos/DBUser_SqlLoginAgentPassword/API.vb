@@ -54,7 +54,7 @@ Namespace Silos.DBUser_SqlLoginAgentPassword
 					End If
 					Proc.Connection = Conn.Conn
 					Proc.CommandType = CommandType.StoredProcedure
-					Proc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18253)
+					Proc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_ProcessDBUser_SqlLoginAgentPassword)
 					Proc.CommandText = PPR.ProcName
 					Proc.Parameters.AddRange(PPRParams.ToArray)
 					' Server messages raised on this connection during execution are gathered into

@@ -76,7 +76,7 @@ Public Class API
 
                 sqlComm.Connection = conn.Conn
                 sqlComm.CommandType = CommandType.StoredProcedure
-                sqlComm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21738)
+                sqlComm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_ProcessDBUser_TwoFactorAccessCode)
                 sqlComm.CommandText = spr.ProcName
 
                 sqlComm.Parameters.AddRange(parametersList.ToArray())

@@ -70,7 +70,7 @@ Namespace Silos.DBUser_TwoFactorAccessCodeRequest
                     'Populate cmd
                     cmdSelect.Connection = conn.Conn
                     cmdSelect.CommandType = CommandType.StoredProcedure
-                    cmdSelect.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21739)
+                    cmdSelect.CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_Permissions_ProcessDBUser_TwoFactorAccessCodeRequest)
                     cmdSelect.CommandText = prsReturn.ProcName
                     cmdSelect.Parameters.AddRange(listParameters.ToArray)
 

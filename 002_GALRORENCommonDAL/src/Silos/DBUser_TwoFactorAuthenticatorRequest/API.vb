@@ -56,7 +56,7 @@ Namespace Silos.DBUser_TwoFactorAuthenticatorRequest
           cmd.Connection = dbConn.Conn
 
           cmd.CommandType = CommandType.StoredProcedure
-          cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21741)
+          cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessDBUser_TwoFactorAuthenticatorRequest)
 
           cmd.CommandText = Result.ProcName
 

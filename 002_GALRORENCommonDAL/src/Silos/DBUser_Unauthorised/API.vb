@@ -68,7 +68,7 @@ Namespace Silos.DBUser_Unauthorised
                     sqlCmd.CommandType = CommandType.StoredProcedure
                     ' The same ID, 21272, is used for the timeout lookup and the web cache expiry
                     ' save.
-                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21272)
+                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Permissions_ProcessDBUser_Unauthorised)
                     sqlCmd.CommandText = pr.ProcName
                     sqlCmd.Parameters.AddRange(sqlParams.ToArray)
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

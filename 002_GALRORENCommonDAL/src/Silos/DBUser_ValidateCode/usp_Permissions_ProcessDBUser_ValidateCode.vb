@@ -134,7 +134,7 @@ Public Class API
 
 				cmd.Connection = conn.Conn
 				cmd.CommandType = CommandType.StoredProcedure
-				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21273)
+				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessDBUser_ValidateCode)
 				cmd.CommandText = result.ProcName
 
 				cmd.Parameters.AddRange(params.ToArray)

@@ -85,7 +85,7 @@ Public Class API
                 cmd.Connection = dbConnection.Conn
                 cmd.CommandType = CommandType.StoredProcedure
                 ' The same number is passed to DBWebCacheExpiry.Save below.
-                cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21275)
+                cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_Permissions_ProcessDBUser_VerifyEmailSent)
 
                 '-------------------------------------------
                 'Assign SqlParamters to the SqlCommand object

@@ -53,7 +53,7 @@ Namespace Silos.DBUser_VerifyRequest
 
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21276)
+                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessDBUser_VerifyRequest)
                     cmd.CommandText = oProcResult.ProcName
                     cmd.Parameters.AddRange(sParams.ToArray())
                     AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

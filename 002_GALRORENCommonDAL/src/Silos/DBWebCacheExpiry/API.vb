@@ -64,9 +64,9 @@ Namespace Silos.DBWebCacheExpiry
                 If wpResult.MasterData Is Nothing Then
                     ' The current tick count becomes the ID that CacheExists looks up.
                     wpResult.CacheItemID = DateTime.Now.Ticks
-                    wpResult.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18617)
-                    wpResult.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(18617)
-                    wpResult.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(18617)
+                    wpResult.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetDBWebCacheExpiry)
+                    wpResult.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetDBWebCacheExpiry)
+                    wpResult.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetDBWebCacheExpiry)
 
                     Dim conn As New Framework.Connection
                     Dim queryDA As New SqlClient.SqlDataAdapter
@@ -187,7 +187,7 @@ Namespace Silos.DBWebCacheExpiry
                     cmd = New SqlClient.SqlCommand With {
                         .Connection = conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18618),
+                        .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_SaveDBWebCacheExpiry),
                         .CommandText = wpResult.ProcName
                     }
 
@@ -256,7 +256,7 @@ Namespace Silos.DBWebCacheExpiry
                     Dim cmd As New SqlClient.SqlCommand With {
                         .Connection = conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18616),
+                        .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_DeleteDBWebCacheExpiry),
                         .CommandText = wpResult.ProcName
                     }
 

@@ -73,7 +73,7 @@ Public Class API
 				With _cmd
 					.Connection = _dbConn.Conn
 					.CommandType = CommandType.StoredProcedure
-					.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16046)
+					.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Admin_ProcessDatabaseBackup)
 					.CommandText = item.ProcName
 
 					'add input parameters

@@ -63,9 +63,9 @@ Public Class API
             'Populate Cache if CacheItem Empty
             If currentItem.MasterData Is Nothing Then
                 currentItem.CacheItemID = Date.Now.Ticks
-                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16088)
-                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16088)
-                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(16088)
+                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetDayOfWeek)
+                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetDayOfWeek)
+                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetDayOfWeek)
 
                 Dim connection As New Framework.Connection
                 Dim startTicks As Long = Date.Now.Ticks

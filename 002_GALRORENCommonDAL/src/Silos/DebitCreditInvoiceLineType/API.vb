@@ -49,9 +49,9 @@ Namespace Silos.DebitCreditInvoiceLineType
         If Result.MasterData Is Nothing Then
           ' The tick value is the identity that CacheExists searches for.
           Result.CacheItemID = Date.Now.Ticks 'Set unique identity
-          Result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22169)
-          Result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22169)
-          Result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(22169)
+          Result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDebitCreditInvoiceLineType)
+          Result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDebitCreditInvoiceLineType)
+          Result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDebitCreditInvoiceLineType)
 
           Dim Conn As New Framework.Connection
           Dim SqlCommand As SqlClient.SqlCommand
@@ -167,7 +167,7 @@ Namespace Silos.DebitCreditInvoiceLineType
           SqlCommand = New SqlClient.SqlCommand With {
             .Connection = Conn.Conn,
             .CommandType = CommandType.StoredProcedure,
-            .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22172),
+            .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveDebitCreditInvoiceLineType),
             .CommandText = Result.ProcName
           }
           SqlCommand.Parameters.AddRange(Params.ToArray)
@@ -239,7 +239,7 @@ Namespace Silos.DebitCreditInvoiceLineType
           Dim SqlCommand As New SqlClient.SqlCommand With {
             .Connection = Conn.Conn,
             .CommandType = CommandType.StoredProcedure,
-            .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22166),
+            .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteDebitCreditInvoiceLineType),
             .CommandText = Result.ProcName
           }
           SqlCommand.Parameters.AddRange(Params.ToArray)

@@ -71,9 +71,9 @@ Public Class API
 
                 cachedData.CacheItemID = DateTime.Now.Ticks
 
-                cachedData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22189)
-                cachedData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22189)
-                cachedData.MaxRows = APSV.DataLayer.GetMaxRows(22189)
+                cachedData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDebitCreditInvoiceLineType_List)
+                cachedData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDebitCreditInvoiceLineType_List)
+                cachedData.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDebitCreditInvoiceLineType_List)
 
                 Dim myConnection As Connection = New Connection
                 Dim dataCommand As SqlCommand

@@ -76,9 +76,9 @@ Public Class API
 
                 cachedData.CacheItemID = DateTime.Now.Ticks
 
-                cachedData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22194)
-                cachedData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22194)
-                cachedData.MaxRows = APSV.DataLayer.GetMaxRows(22194)
+                cachedData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDebitCreditInvoiceLineType_SimpleList)
+                cachedData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDebitCreditInvoiceLineType_SimpleList)
+                cachedData.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDebitCreditInvoiceLineType_SimpleList)
 
                 Dim myConnection As Connection = New Connection
                 Dim dataCommand As SqlCommand

@@ -79,7 +79,7 @@ Namespace Silos.DebitCreditInvoiceLineType_SortOrder
                     cmd = New SqlClient.SqlCommand With {
                         .Connection = dbConn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22173),
+                        .CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveDebitCreditInvoiceLineType_SortOrder),
                         .CommandText = result.ProcName}
 
                     ' Add the parameters.

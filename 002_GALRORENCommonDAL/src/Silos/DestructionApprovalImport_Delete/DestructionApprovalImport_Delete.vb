@@ -74,7 +74,7 @@ Namespace Silos.DestructionApprovalImport_Delete
 
                     cmd.Connection = dbConn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22569)
+                    cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDestructionApprovalImport_Delete)
                     cmd.CommandText = result.ProcName
 
                     ' Add the parameters.

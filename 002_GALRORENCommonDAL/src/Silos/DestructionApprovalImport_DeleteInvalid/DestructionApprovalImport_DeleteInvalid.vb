@@ -76,7 +76,7 @@ Namespace Silos.DestructionApprovalImport_DeleteInvalid
 
                     cmd.Connection = dbConn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22570)
+                    cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDestructionApprovalImport_DeleteInvalid)
                     cmd.CommandText = result.ProcName
 
                     ' Add the parameters.

@@ -75,7 +75,7 @@ Namespace Silos.DestructionApprovalImport_Validate
 
                     cmd.Connection = dbConn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22571)
+                    cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDestructionApprovalImport_Validate)
                     cmd.CommandText = result.ProcName
 
                     ' Add the parameters.

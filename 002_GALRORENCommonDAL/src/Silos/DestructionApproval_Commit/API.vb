@@ -54,7 +54,7 @@ Public Class API
 
                     AppCommand.Connection = AppConnection.Conn
                     AppCommand.CommandType = CommandType.StoredProcedure
-                    AppCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22568)
+                    AppCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessDestructionApproval_Commit)
                     AppCommand.CommandText = oProcResult.ProcName
                     AppCommand.Parameters.AddRange(paramList.ToArray)
                     AddHandler AppCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

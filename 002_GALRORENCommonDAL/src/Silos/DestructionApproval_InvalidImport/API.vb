@@ -81,9 +81,9 @@ Namespace Silos.DestructionApproval_InvalidImport
 
                     ' The ID is the query start time in ticks; CacheExists looks items up by it.
                     currentItem.CacheItemID = Date.Now.Ticks
-                    currentItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22566)
-                    currentItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22566)
-                    currentItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22566)
+                    currentItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDestructionApproval_InvalidImport)
+                    currentItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDestructionApproval_InvalidImport)
+                    currentItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDestructionApproval_InvalidImport)
 
                     ' For now, a direct ADO.Net call to the Sql stored proc...
                     Dim dalConn As New DAL.Framework.Connection

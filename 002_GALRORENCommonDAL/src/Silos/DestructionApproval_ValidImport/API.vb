@@ -82,9 +82,9 @@ Namespace Silos.DestructionApproval_ValidImport
 
                     ' The ID is the query start time in ticks; CacheExists looks items up by it.
                     currentItem.CacheItemID = Date.Now.Ticks
-                    currentItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22567)
-                    currentItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22567)
-                    currentItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22567)
+                    currentItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDestructionApproval_ValidImport)
+                    currentItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDestructionApproval_ValidImport)
+                    currentItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDestructionApproval_ValidImport)
 
                     ' For now, a direct ADO.Net call to the Sql stored proc...
                     Dim dalConn As New DAL.Framework.Connection

@@ -73,9 +73,9 @@ Namespace Silos.DestructionCertificate
 					' Set cache expiry
 					ci.CacheItemID = Date.Now.Ticks
 					' The timeout, expiry and row cap all come from the same setting key.
-					ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19101)
-					ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19101)
-					ci.MaxRows = APSV.DataLayer.GetMaxRows(19101)
+					ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDestructionCertificate)
+					ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDestructionCertificate)
+					ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDestructionCertificate)
 
 					Dim conn As New Connection
 					Dim comm As SqlCommand
@@ -211,7 +211,7 @@ Namespace Silos.DestructionCertificate
 					' Do a typed comm
 					comm = New SqlCommand With {.Connection = conn.Conn,
 																			.CommandType = CommandType.StoredProcedure,
-																			.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19106),
+																			.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveDestructionCertificate),
 																			.CommandText = pr.ProcName
 																			}
 					comm.Parameters.AddRange(SQLParameters.ToArray)

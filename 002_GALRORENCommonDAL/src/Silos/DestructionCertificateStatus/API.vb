@@ -72,9 +72,9 @@ Namespace Silos.DestructionCertificateStatus
 
                     ' The ID is the query start time in ticks; CacheExists looks items up by it.
                     currentItem.CacheItemID = Date.Now.Ticks
-                    currentItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(19244)
-                    currentItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19244)
-                    currentItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(19244)
+                    currentItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDestructionCertificateStatus)
+                    currentItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDestructionCertificateStatus)
+                    currentItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDestructionCertificateStatus)
 
                     ' For now, a direct ADO.Net call to the Sql stored proc...
                     Dim dalConn As New DAL.Framework.Connection

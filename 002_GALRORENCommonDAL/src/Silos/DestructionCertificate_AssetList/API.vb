@@ -78,9 +78,9 @@ Namespace Silos.DestructionCertificate_AssetList
           sheetGetData.CacheItemID = Date.Now.Ticks
           ' The timeout, expiry and row limit all come from the data layer settings under the same
           ' key, 19102.
-          sheetGetData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19102)
-          sheetGetData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19102)
-          sheetGetData.MaxRows = APSV.DataLayer.GetMaxRows(19102)
+          sheetGetData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDestructionCertificate_AssetList)
+          sheetGetData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDestructionCertificate_AssetList)
+          sheetGetData.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDestructionCertificate_AssetList)
 
           'make first connection to db - fill master table data
           Dim dbconn As New Connection

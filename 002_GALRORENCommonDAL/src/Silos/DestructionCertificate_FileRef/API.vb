@@ -69,7 +69,7 @@ Namespace Silos.DestructionCertificate_FileRef
           cmd = New SqlCommand With {
           .Connection = dbconn.Conn,
           .CommandType = CommandType.StoredProcedure,
-          .CommandTimeout = APSV.DataLayer.GetQueryTimeout(19120),
+          .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveDestructionCertificate_FileRef),
           .CommandText = procResult.ProcName}
 
           'add the params

@@ -63,7 +63,7 @@ Public Class API
                 cmd.Connection = Connection.Conn
                 cmd.CommandType = CommandType.StoredProcedure
                 ' An override replaces the configured timeout; per SqlCommand, 0 means no limit.
-                cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), APSV.DataLayer.GetQueryTimeout(19104))
+                cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDestructionCertificate_Generate))
                 cmd.CommandText = ProcResult.ProcName
                 cmd.Parameters.AddRange(sqlParams.ToArray)
 

@@ -77,9 +77,9 @@ Public Class API
 			' Still empty means no cached result matched, so the procedure is queried.
 			If newCacheItem.MasterData Is Nothing Then
 				newCacheItem.CacheItemID = Date.Now.Ticks
-				newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19103)
-				newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19103)
-				newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19103)
+				newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDestructionCertificate_List)
+				newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDestructionCertificate_List)
+				newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDestructionCertificate_List)
 
 
 				Dim l_Conn As New Connection

@@ -70,7 +70,7 @@ Public Class API
                 Else
                     cmd.Connection = con.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19245)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessDestructionCertificate_Sign)
 
                     cmd.CommandText = procResult.ProcName
                     cmd.Parameters.AddRange(procParams.ToArray)

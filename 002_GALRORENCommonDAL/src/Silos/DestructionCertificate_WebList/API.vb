@@ -117,9 +117,9 @@ Namespace Silos.DestructionCertificate_WebList
                     oItem.CacheItemID = DateTime.Now.Ticks
                     ' Settings are read on each fetch, so a change applies from the next uncached
                     ' search.
-                    oItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19132)
-                    oItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19132)
-                    oItem.MaxRows = APSV.DataLayer.GetMaxRows(19132)
+                    oItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDestructionCertificate_WebList)
+                    oItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDestructionCertificate_WebList)
+                    oItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDestructionCertificate_WebList)
 
                     'Dimension SQL Interface objects
                     Dim Conn As New DAL.Framework.Connection

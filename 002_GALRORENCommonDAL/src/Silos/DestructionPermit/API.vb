@@ -65,9 +65,9 @@ Namespace Silos.DestructionPermit
                 If cacheItem.MasterData Is Nothing Then
 
                     cacheItem.CacheItemID = Date.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19484)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19484)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19484)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDestructionPermit)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDestructionPermit)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDestructionPermit)
 
                     Dim Conn As New Connection
 

@@ -65,9 +65,9 @@ Namespace Silos.DispatchApprovedStatus
                 If cacheItem.MasterData Is Nothing Then
 
                     cacheItem.CacheItemID = Date.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20740)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20740)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20740)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchApprovedStatus)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchApprovedStatus)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchApprovedStatus)
 
                     Dim Conn As New Connection
 

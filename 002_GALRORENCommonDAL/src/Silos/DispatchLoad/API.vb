@@ -72,9 +72,9 @@ Public Class API
 
         ' Creation ticks serve as the cache id.
         returnValue.CacheItemID = Date.Now.Ticks
-        returnValue.QueryTimeout = DataLayer.GetQueryTimeout(20610)
-        returnValue.CacheExpiryMins = DataLayer.GetCacheExpiryMins(20610)
-        returnValue.MaxRows = DataLayer.GetMaxRows(20610)
+        returnValue.QueryTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchLoad)
+        returnValue.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchLoad)
+        returnValue.MaxRows = DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchLoad)
 
         Dim conn As Connection = New Connection
         Dim cmd As Microsoft.Data.SqlClient.SqlCommand
@@ -174,7 +174,7 @@ Public Class API
       Try
         If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
         ' Saving uses its own timeout setting, separate from the read timeout.
-        cmd = New Microsoft.Data.SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = Data.CommandType.StoredProcedure, .CommandTimeout = DataLayer.GetQueryTimeout(20611), .CommandText = returnValue.ProcName}
+        cmd = New Microsoft.Data.SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = Data.CommandType.StoredProcedure, .CommandTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveDispatchLoad), .CommandText = returnValue.ProcName}
         cmd.Parameters.AddRange(saveParameters.ToArray)
         cmd.ExecuteNonQuery()
         ' A DBNull id after execution is treated as failure, so a success result always carries an

@@ -96,9 +96,9 @@ Namespace Silos.DispatchLoadOrder
                     newcacheItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row cap are read again on every miss, so changed
                     ' settings apply to the next database load.
-                    newcacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21533)
-                    newcacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21533)
-                    newcacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21533)
+                    newcacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetDispatchLoadOrder)
+                    newcacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetDispatchLoadOrder)
+                    newcacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetDispatchLoadOrder)
 
                     Dim conn As New Connection
                     Dim cmd As SqlCommand
@@ -244,7 +244,7 @@ Namespace Silos.DispatchLoadOrder
                     cmd = New SqlCommand() With {
                         .Connection = conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21540),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveDispatchLoadOrder),
                         .CommandText = ret.ProcName
                     }
 
@@ -326,7 +326,7 @@ Namespace Silos.DispatchLoadOrder
                     cmd = New SqlCommand() With {
                         .Connection = conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21530),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteDispatchLoadOrder),
                         .CommandText = ret.ProcName
                     }
 

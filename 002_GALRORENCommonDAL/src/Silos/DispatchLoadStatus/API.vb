@@ -60,9 +60,9 @@ Public Class API
       If returnValue.MasterData Is Nothing Then
 
         returnValue.CacheItemID = Date.Now.Ticks
-        returnValue.QueryTimeout = DataLayer.GetQueryTimeout(20641)
-        returnValue.CacheExpiryMins = DataLayer.GetCacheExpiryMins(20641)
-        returnValue.MaxRows = DataLayer.GetMaxRows(20641)
+        returnValue.QueryTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchLoadStatus)
+        returnValue.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchLoadStatus)
+        returnValue.MaxRows = DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchLoadStatus)
 
         Dim conn As Connection = New Connection
         Dim cmd As Microsoft.Data.SqlClient.SqlCommand

@@ -71,7 +71,7 @@ Public Class API
                 With command
                     .Connection = conn.Conn
                     .CommandType = CommandType.StoredProcedure
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20630)
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessDispatchLoad_Cancel)
 
                     .CommandText = result.ProcName
                     .Parameters.AddRange(sqlParameters.ToArray)

@@ -66,7 +66,7 @@ Public Class API
                 With command
                     .Connection = conn.Conn
                     .CommandType = CommandType.StoredProcedure
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20633)
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessDispatchLoad_Dispatch)
 
                     .CommandText = result.ProcName
                     .Parameters.AddRange(sqlParameters.ToArray)

@@ -122,10 +122,10 @@ Public Class API
 
                 ' The tick count doubles as the cache id.
                 cacheItem.CacheItemID = Date.Now.Ticks
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20640)
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchLoad_List)
 
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20640)
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20640)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchLoad_List)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchLoad_List)
 
                 'If we're here the data is not cached yet so we need to do a DB call
                 ' and cache the result

@@ -84,9 +84,9 @@ Namespace Silos.DispatchLoad_SimpleList
                     ' items up by it.
                     result.CacheItemID = Date.Now.Ticks
                     '- get generic query data
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20639)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20639)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(20639)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchLoad_SimpleList)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchLoad_SimpleList)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchLoad_SimpleList)
 
                     '- get data from procedure query
                     Dim c As New Framework.Connection()

@@ -70,9 +70,9 @@ Public Class API
                 ' The ID is the current tick count, so it is unique only while no two loads start
                 ' in the same tick.
                 cacheItem.CacheItemID = Date.Now.Ticks
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16402)
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16402)
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16402)
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrder)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrder)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrder)
 
                 Dim dbConn As New Connection()
                 Dim sqlComm As SqlClient.SqlCommand
@@ -191,7 +191,7 @@ Public Class API
                 If dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
                     Throw New Exception(dbConn.ConnectionError)
                 End If
-                sqlComm = New SqlClient.SqlCommand With {.Connection = dbConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16403), .CommandText = procResult.ProcName}
+                sqlComm = New SqlClient.SqlCommand With {.Connection = dbConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveDispatchOrder), .CommandText = procResult.ProcName}
                 sqlComm.Parameters.AddRange(parameters.ToArray())
                 sqlComm.ExecuteNonQuery()
 

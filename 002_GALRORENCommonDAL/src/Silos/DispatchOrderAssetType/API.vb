@@ -85,9 +85,9 @@ Namespace Silos.DispatchOrderAssetType
                     ' items up by it.
                     result.CacheItemID = Date.Now.Ticks
                     '- get generic query data
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16410)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16410)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(16410)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrderAssetType)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrderAssetType)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrderAssetType)
 
                     '- get data from procedure query
                     Dim c As New Framework.Connection()
@@ -189,7 +189,7 @@ Namespace Silos.DispatchOrderAssetType
                 Try
                     If Not c.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(c.ConnectionError)
                     ' This timeout setting is looked up separately from the one Get uses.
-                    comm = New SqlClient.SqlCommand With {.Connection = c.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20591), .CommandText = result.ProcName}
+                    comm = New SqlClient.SqlCommand With {.Connection = c.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveDispatchOrderAssetType), .CommandText = result.ProcName}
                     comm.Parameters.AddRange(pl.ToArray)
 
                     comm.ExecuteNonQuery()
@@ -255,7 +255,7 @@ Namespace Silos.DispatchOrderAssetType
                 Try
                     If Not c.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(c.ConnectionError)
 
-                    comm = New SqlClient.SqlCommand With {.Connection = c.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20596), .CommandText = result.ProcName}
+                    comm = New SqlClient.SqlCommand With {.Connection = c.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteDispatchOrderAssetType), .CommandText = result.ProcName}
                     comm.Parameters.AddRange(pl.ToArray)
 
                     comm.ExecuteNonQuery()

@@ -66,9 +66,9 @@ Public Class API
             ' cached match.
             If ci.MasterData Is Nothing Then
                 ci.CacheItemID = Date.Now.Ticks
-                ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20597)
-                ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20597)
-                ci.MaxRows = APSV.DataLayer.GetMaxRows(20597)
+                ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrderAssetType_List)
+                ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrderAssetType_List)
+                ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrderAssetType_List)
 
                 Dim DALConnection As New Framework.Connection
                 Dim DALCommand As SqlClient.SqlCommand

@@ -64,9 +64,9 @@ Public Class API
             ' item.
             If ci.MasterData Is Nothing Then
                 ci.CacheItemID = Date.Now.Ticks
-                ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19338)
-                ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19338)
-                ci.MaxRows = APSV.DataLayer.GetMaxRows(19338)
+                ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Common.DAL.Constants.Enums.DBProcData.usp_GetDispatchOrderFile)
+                ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Common.DAL.Constants.Enums.DBProcData.usp_GetDispatchOrderFile)
+                ci.MaxRows = APSV.DataLayer.GetMaxRows(Common.DAL.Constants.Enums.DBProcData.usp_GetDispatchOrderFile)
 
                 Dim DALConnection As New Framework.Connection
                 Dim DALCommand As SqlClient.SqlCommand
@@ -196,7 +196,7 @@ Public Class API
                 DALCommand = New SqlClient.SqlCommand
                 DALCommand.Connection = DALConnection.Conn
                 DALCommand.CommandType = CommandType.StoredProcedure
-                DALCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19340)
+                DALCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Common.DAL.Constants.Enums.DBProcData.usp_SaveDispatchOrderFile)
                 DALCommand.CommandText = CacheResult.ProcName
 
                 DALCommand.Parameters.AddRange(Parameters.ToArray)
@@ -277,7 +277,7 @@ Public Class API
                 DALCommand = New SqlClient.SqlCommand
                 DALCommand.Connection = DALConnection.Conn
                 DALCommand.CommandType = CommandType.StoredProcedure
-                DALCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19336)
+                DALCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Common.DAL.Constants.Enums.DBProcData.usp_DeleteDispatchOrderFile)
                 DALCommand.CommandText = CacheResult.ProcName
 
                 DALCommand.Parameters.AddRange(Parameters.ToArray)

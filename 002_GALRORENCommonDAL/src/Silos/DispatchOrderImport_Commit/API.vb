@@ -59,7 +59,7 @@ Namespace Silos.DispatchOrderImport_Commit
 
           _cmd.Connection = oConn.Conn
           _cmd.CommandType = CommandType.StoredProcedure
-          _cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20593)
+          _cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDispatchOrderImport_Commit)
           _cmd.CommandText = _result.ProcName
 
           _cmd.Parameters.AddRange(_parameters.ToArray)

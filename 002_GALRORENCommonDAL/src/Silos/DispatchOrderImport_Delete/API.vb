@@ -74,7 +74,7 @@ Namespace Silos.DispatchOrderImport_Delete
                     ' Nothing and the Finally block skips RemoveHandler.
                     sqlCmd.Connection = dbConnection.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
-                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20589)
+                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDispatchOrderImport_Delete)
                     sqlCmd.CommandText = retVal.ProcName
                     sqlCmd.Parameters.AddRange(_Parameters.ToArray())
 

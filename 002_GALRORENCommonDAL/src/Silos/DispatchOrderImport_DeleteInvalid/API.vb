@@ -74,7 +74,7 @@ Namespace Silos.DispatchOrderImport_DeleteInvalid
                     ' Nothing, which the Finally block checks.
                     sqlCmd.Connection = dbConnection.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
-                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20590)
+                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDispatchOrderImport_DeleteInvalid)
                     sqlCmd.CommandText = retVal.ProcName
                     sqlCmd.Parameters.AddRange(_Parameters.ToArray())
 

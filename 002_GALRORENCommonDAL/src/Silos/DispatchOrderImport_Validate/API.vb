@@ -73,7 +73,7 @@ Namespace Silos.DispatchOrderImport_Validate
                     ' the Finally block checks for that.
                     sqlCmd.Connection = dbConnection.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
-                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20592)
+                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDispatchOrderImport_Validate)
                     sqlCmd.CommandText = retVal.ProcName
                     sqlCmd.Parameters.AddRange(_Parameters.ToArray())
 

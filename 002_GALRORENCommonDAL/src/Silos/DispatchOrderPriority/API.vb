@@ -67,9 +67,9 @@ Namespace Silos.DispatchOrderPriority
             ' ID.
             .CacheItemID = DateTime.Now.Ticks
             ' The same key sets the timeout, the cache lifetime and the row cap.
-            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(20661)
-            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20661)
-            .MaxRows = APSV.DataLayer.GetMaxRows(20661)
+            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrderPriority)
+            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrderPriority)
+            .MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrderPriority)
           End With
 
           'Execute the sql command to fill the master dataset.

@@ -67,9 +67,9 @@ Namespace Silos.DispatchOrderStatus
             ' ID.
             .CacheItemID = DateTime.Now.Ticks
             ' The same key sets the timeout, the cache lifetime and the row cap.
-            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(16401)
-            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16401)
-            .MaxRows = APSV.DataLayer.GetMaxRows(16401)
+            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrderStatus)
+            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrderStatus)
+            .MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrderStatus)
           End With
 
           'Execute the sql command to fill the master dataset.

@@ -85,9 +85,9 @@ Namespace Silos.DispatchOrderStockLocation_LayerList
             ' ID.
             .CacheItemID = DateTime.Now.Ticks
             ' The same key sets the timeout, the cache lifetime and the row cap.
-            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(20724)
-            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20724)
-            .MaxRows = APSV.DataLayer.GetMaxRows(20724)
+            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_LayerList)
+            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_LayerList)
+            .MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_LayerList)
           End With
 
           'Execute the sql command to fill the master dataset.

@@ -61,9 +61,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20846)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20846)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(20846)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_List)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_List)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_List)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

@@ -133,9 +133,9 @@ Public Class API
             If item.MasterData Is Nothing Then
                 ' The tick count gives a new ID for each fetch and is what CacheExists looks up.
                 item.CacheItemID = Date.Now.Ticks
-                item.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20842)
-                item.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20842)
-                item.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20842)
+                item.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_StockCageFullList)
+                item.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_StockCageFullList)
+                item.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_StockCageFullList)
                 'Connect to db
                 Dim conn As New GALROREN.Common.DAL.Framework.Connection, da As New SqlDataAdapter, dt As New System.Data.DataTable
                 Dim startTimeTicks As Long = Date.Now.Ticks

@@ -85,10 +85,10 @@ Namespace Silos.DispatchOrderStockLocation_StockCageList
 
                     newCacheItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row limit are all looked up with the same key.
-                    newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20723)
+                    newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_StockCageList)
 
-                    newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20723)
-                    newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20723)
+                    newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_StockCageList)
+                    newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrderStockLocation_StockCageList)
 
                     Dim conn As New Connection
                     Dim command As SqlCommand

@@ -57,10 +57,10 @@ Namespace Silos.DispatchOrderType
 
                     newCacheItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row limit are all looked up with the same key.
-                    newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16400)
+                    newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrderType)
 
-                    newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16400)
-                    newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16400)
+                    newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrderType)
+                    newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrderType)
 
                     Dim conn As New Connection
                     Dim command As SqlCommand

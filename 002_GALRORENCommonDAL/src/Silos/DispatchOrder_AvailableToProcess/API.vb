@@ -141,7 +141,7 @@ Namespace Silos.DispatchOrder_AvailableToProcess
                     Cmd.Connection = conn.Conn
                     Cmd.CommandType = CommandType.StoredProcedure
                     ' The same number is passed to the cache expiry save below.
-                    Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20662)
+                    Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDispatchOrder_AvailableToProcess)
 
                     '===========================================================================
                     'This SP does not handle :copy: parameters so we don't include them here

@@ -81,9 +81,9 @@ Public Class API
                 item.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row limit are read on every miss, so a changed setting
                 ' applies to the next fetch.
-                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22583)
-                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22583)
-                item.MaxRows = APSV.DataLayer.GetMaxRows(22583)
+                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrder_ByDispatchLoadID)
+                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrder_ByDispatchLoadID)
+                item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrder_ByDispatchLoadID)
 
                 Dim dbConnection As New Connection
                 Dim sqlDataAdapter As New SqlDataAdapter

@@ -94,7 +94,7 @@ Public Class API
                 If Not dbConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbConnection.ConnectionError)
                 command.Connection = dbConnection.Conn
                 command.CommandType = CommandType.StoredProcedure
-                command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16439)
+                command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessDispatchOrder_CalcTotals)
                 command.CommandText = procResult.ProcName
                 command.Parameters.AddRange(ParamList.ToArray())
                 ' Attached before execution so server informational messages raised by the

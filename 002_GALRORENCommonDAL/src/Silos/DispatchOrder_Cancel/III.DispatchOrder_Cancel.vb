@@ -85,7 +85,7 @@ Public Class API
                 'exec sproc
                 command.Connection = connection.Conn
                 command.CommandType = CommandType.StoredProcedure
-                command.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16728)
+                command.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDispatchOrder_Cancel)
                 command.CommandText = procResult.ProcName
                 command.Parameters.AddRange(parameters.ToArray)
                 AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

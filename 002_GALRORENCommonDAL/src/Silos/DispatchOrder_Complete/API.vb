@@ -72,7 +72,7 @@ Namespace Silos.DispatchOrder_Complete
                     With sqlCmd
                         .Connection = dbConn.Conn
                         .CommandType = CommandType.StoredProcedure
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(22584)
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessDispatchOrder_Complete)
                         .CommandText = procResult.ProcName
                         .Parameters.AddRange(parameters.ToArray)
 

@@ -111,9 +111,9 @@ Namespace Silos.DispatchOrder_InvalidImport
           c.CacheItemID = DateTime.Now.Ticks
           ' Timeout, expiry and row cap are read on every load. A changed setting affects new
           ' loads only; cached items keep the values they were loaded with.
-          c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20587)
-          c.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20587)
-          c.MaxRows = APSV.DataLayer.GetMaxRows(20587)
+          c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrder_InvalidImport)
+          c.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrder_InvalidImport)
+          c.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrder_InvalidImport)
 
           Dim conn As New Connection
           Dim cmd As SqlCommand
@@ -344,9 +344,9 @@ Namespace Silos.DispatchOrder_DispatchList
 
           c.CacheItemID = DateTime.Now.Ticks
           ' Read on every load; cached items keep the values they were loaded with.
-          c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17131)
-          c.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17131)
-          c.MaxRows = APSV.DataLayer.GetMaxRows(17131)
+          c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrder_DispatchList)
+          c.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrder_DispatchList)
+          c.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrder_DispatchList)
 
           Dim conn As New Connection
           Dim cmd As SqlCommand

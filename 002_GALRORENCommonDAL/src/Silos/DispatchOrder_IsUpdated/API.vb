@@ -70,7 +70,7 @@ Public Class API
 #End Region
         Cmd.Connection = Cnn.Conn
         Cmd.CommandType = CommandType.StoredProcedure
-        Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22487)
+        Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessDispatchOrder_IsUpdated)
 #Region "Execute"
 
         Cmd.CommandText = r.ProcName

@@ -171,9 +171,9 @@ Namespace Silos.DispatchOrder_List
                     dataRequest.CacheItemID = Date.Now.Ticks
                     ' The same key is used for the timeout, expiry and row-limit settings of this
                     ' search.
-                    dataRequest.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16399)
-                    dataRequest.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16399)
-                    dataRequest.MaxRows = APSV.DataLayer.GetMaxRows(16399)
+                    dataRequest.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrder_List)
+                    dataRequest.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrder_List)
+                    dataRequest.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrder_List)
                     Dim conn As New Connection()
                     Dim cmd As SqlCommand
                     Dim adaptor As New SqlDataAdapter

@@ -81,9 +81,9 @@ Public Class API
 
 
                 newCI.CacheItemID = DateTime.Now.Ticks
-                newCI.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16398)
-                newCI.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16398)
-                newCI.MaxRows = APSV.DataLayer.GetMaxRows(16398)
+                newCI.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrder_SimpleList)
+                newCI.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrder_SimpleList)
+                newCI.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrder_SimpleList)
 
                 Dim Conn As New Connection
                 Dim Cmd As SqlClient.SqlCommand

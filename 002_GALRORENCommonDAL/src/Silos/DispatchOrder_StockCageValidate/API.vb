@@ -72,9 +72,9 @@ Public Class API
 
 
                 newCI.CacheItemID = DateTime.Now.Ticks
-                newCI.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20665)
-                newCI.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20665)
-                newCI.MaxRows = APSV.DataLayer.GetMaxRows(20665)
+                newCI.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrder_StockCageValidate)
+                newCI.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrder_StockCageValidate)
+                newCI.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrder_StockCageValidate)
 
                 Dim Conn As New Connection
                 Dim Cmd As SqlClient.SqlCommand

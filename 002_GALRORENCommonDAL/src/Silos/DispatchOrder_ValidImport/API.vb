@@ -62,9 +62,9 @@ Public Class API
         ' CacheExists finds items by this tick-based ID.
         currentCache.CacheItemID = Date.Now.Ticks
         ' Timeout, expiry and row limit are all read from entry 20588.
-        currentCache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20588)
-        currentCache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20588)
-        currentCache.MaxRows = APSV.DataLayer.GetMaxRows(20588)
+        currentCache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetDispatchOrder_ValidImport)
+        currentCache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetDispatchOrder_ValidImport)
+        currentCache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetDispatchOrder_ValidImport)
 
         Dim conn As New Connection()
 

@@ -58,7 +58,7 @@ Public Class API
 
         sqlc.Connection = conn.Conn
         sqlc.CommandType = CommandType.StoredProcedure
-        sqlc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17293)
+        sqlc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Admin_ProcessDropAllFunctions)
         sqlc.CommandText = procResult.ProcName
         sqlc.Parameters.AddRange(parameters.ToArray)
         AddHandler sqlc.Connection.InfoMessage, AddressOf Proc_InfoMessage

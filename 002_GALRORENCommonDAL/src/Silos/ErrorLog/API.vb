@@ -102,9 +102,9 @@ Namespace Silos.ErrorLog
           ' The creation time in ticks is the ID that CacheExists looks up.
           newItem.CacheItemID = DateTime.Now.Ticks
           ' Timeout, expiry and row limit all come from the same settings key.
-          newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16095)
-          newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16095)
-          newItem.MaxRows = APSV.DataLayer.GetMaxRows(16095)
+          newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetErrorLog)
+          newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetErrorLog)
+          newItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetErrorLog)
 
           'set generic proc info
           Dim dbConn As New GALROREN.Common.DAL.Framework.Connection
@@ -252,7 +252,7 @@ Namespace Silos.ErrorLog
           End If
 
           'Set the command to use the connection and stored procedure
-          dbCmd = New SqlCommand() With {.Connection = dbConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16118), .CommandText = result.ProcName}
+          dbCmd = New SqlCommand() With {.Connection = dbConn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_SaveErrorLog), .CommandText = result.ProcName}
           dbCmd.Parameters.AddRange(parameters.ToArray)
 
           'input/outputs

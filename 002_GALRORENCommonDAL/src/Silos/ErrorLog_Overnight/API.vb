@@ -60,7 +60,7 @@ Namespace Silos.ErrorLog_Overnight
                     With sqlComm
                         .Connection = conn.Conn
                         .CommandType = CommandType.StoredProcedure
-                        .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(20097)) 'If OverrideQueryTimeout is Nothing then retrieve the timeout from properties else supply it to the sql command object
+                        .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_System_ProcessErrorLog_Overnight)) 'If OverrideQueryTimeout is Nothing then retrieve the timeout from properties else supply it to the sql command object
                         .CommandText = result.ProcName
                         .Parameters.AddRange(sqlParams.ToArray)
                         AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage

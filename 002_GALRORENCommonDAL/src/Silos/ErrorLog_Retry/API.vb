@@ -48,7 +48,7 @@ Public Class API
                 dalCmd.Connection = dalConn.Conn
                 dalCmd.CommandType = CommandType.StoredProcedure
                 ' A caller-supplied timeout takes precedence over the configured one.
-                dalCmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(16113))
+                dalCmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessErrorLog_Retry))
                 dalCmd.CommandText = Execute.ProcName
                 dalCmd.Parameters.AddRange(paramList.ToArray)
 

@@ -40,9 +40,9 @@ Public Class API
             If cacheEntry.MasterData Is Nothing Then
                 ' The ID is the creation time in ticks.
                 cacheEntry.CacheItemID = Now.Ticks
-                cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21509)
-                cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21509)
-                cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(21509)
+                cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetErrorLog_SQLTimeoutAlertText)
+                cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetErrorLog_SQLTimeoutAlertText)
+                cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetErrorLog_SQLTimeoutAlertText)
                 Dim dalConn As New DAL.Framework.Connection
                 Dim dalCmd As Microsoft.Data.SqlClient.SqlCommand
                 Dim dalAdapter As New Microsoft.Data.SqlClient.SqlDataAdapter

@@ -40,9 +40,9 @@ Public Class API
             If cacheEntry.MasterData Is Nothing Then
                 ' The ID is the creation time in ticks.
                 cacheEntry.CacheItemID = Now.Ticks
-                cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21510)
-                cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21510)
-                cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(21510)
+                cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetErrorLog_SQLTimeoutList)
+                cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetErrorLog_SQLTimeoutList)
+                cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetErrorLog_SQLTimeoutList)
                 Dim dalConn As New DAL.Framework.Connection
                 Dim dalCmd As Microsoft.Data.SqlClient.SqlCommand
                 Dim dalAdapter As New Microsoft.Data.SqlClient.SqlDataAdapter

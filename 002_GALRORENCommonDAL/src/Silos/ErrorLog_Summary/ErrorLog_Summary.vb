@@ -94,9 +94,9 @@ Namespace Silos.ErrorLog_Summary
                 If ob.MasterData Is Nothing Then
                     Dim dt As New DataTable
                     ob.CacheItemID = DateTime.Now.Ticks
-                    ob.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16096)
-                    ob.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16096)
-                    ob.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16096)
+                    ob.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetErrorLog_Summary)
+                    ob.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetErrorLog_Summary)
+                    ob.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetErrorLog_Summary)
                     Dim Conn As New DAL.Framework.Connection
                     Dim Cmd As SqlClient.SqlCommand
                     Dim Adap As New SqlClient.SqlDataAdapter

@@ -171,9 +171,9 @@ Namespace Silos.ErrorType
                 If ob.MasterData Is Nothing Then
                     Dim dt As New DataTable
                     ob.CacheItemID = DateTime.Now.Ticks
-                    ob.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16097)
-                    ob.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16097)
-                    ob.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16097)
+                    ob.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetErrorType)
+                    ob.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetErrorType)
+                    ob.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetErrorType)
                     Dim Conn As New DAL.Framework.Connection
                     Dim Cmd As SqlClient.SqlCommand
                     Dim Adap As New SqlClient.SqlDataAdapter

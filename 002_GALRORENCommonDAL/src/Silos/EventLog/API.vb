@@ -82,9 +82,9 @@ Public Class API
                 cacheEntry.CacheItemID = Date.Now.Ticks
                 ' The same key is passed to all three settings lookups, so this query's timeout,
                 ' cache lifetime and row limit are read together before the connection opens.
-                cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16098)
-                cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16098)
-                cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(16098)
+                cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_System_GetEventLog)
+                cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_System_GetEventLog)
+                cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_System_GetEventLog)
 
                 'Initialise working variables.
                 Dim cnQuery As New Framework.Connection
@@ -235,7 +235,7 @@ Public Class API
                 End If
 
                 'Initialise a command object based on the proc name and connection.
-                cmdQuery = New SqlCommand With {.Connection = cnQuery.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16119), .CommandText = dalResult.ProcName}
+                cmdQuery = New SqlCommand With {.Connection = cnQuery.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_System_SaveEventLog), .CommandText = dalResult.ProcName}
 
                 'Add parameters to the command object.
                 cmdQuery.Parameters.AddRange(params.ToArray)

@@ -86,7 +86,7 @@ Public Class API
                 'Initialise a command object based on the proc name and connection.
                 cmdQuery.Connection = cnQuery.Conn
                 cmdQuery.CommandType = CommandType.StoredProcedure
-                cmdQuery.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16115)
+                cmdQuery.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_System_ProcessEventLog_Complete)
                 cmdQuery.CommandText = dalResult.ProcName
 
                 'Add parameters to the command object.

@@ -70,9 +70,9 @@ Namespace Silos.EventLog_DeploymentList
                 If cacheItem.MasterData Is Nothing Then
 
                     cacheItem.CacheItemID = DateTime.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20121)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20121)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20121)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetEventLog_DeploymentList)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetEventLog_DeploymentList)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetEventLog_DeploymentList)
 
                     Dim connection As New Connection
                     Dim dbAdapter As New SqlDataAdapter

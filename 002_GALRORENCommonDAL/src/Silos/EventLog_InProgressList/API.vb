@@ -66,9 +66,9 @@ Namespace Silos.EventLog_InProgressList
                 If cacheItem.MasterData Is Nothing Then
 
                     cacheItem.CacheItemID = DateTime.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22012)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22012)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22012)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetEventLog_InProgressList)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetEventLog_InProgressList)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetEventLog_InProgressList)
 
                     Dim connection As New Connection
                     Dim dbAdapter As New SqlDataAdapter

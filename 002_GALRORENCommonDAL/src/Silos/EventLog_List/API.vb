@@ -55,9 +55,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16099)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16099)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(16099)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetEventLog_List)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetEventLog_List)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetEventLog_List)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

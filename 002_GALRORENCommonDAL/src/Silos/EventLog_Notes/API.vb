@@ -58,7 +58,7 @@ Public Class API
                 End If
                 comm.Connection = conn.Conn
                 comm.CommandType = CommandType.StoredProcedure
-                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16120)
+                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_System_SaveEventLog_Notes)
                 comm.CommandText = r.ProcName
                 comm.Parameters.AddRange(args.ToArray)
 

@@ -56,7 +56,7 @@ Namespace Silos.EventLog_Overnight
                             .CommandType = CommandType.StoredProcedure
                             ' An explicit override, including zero (no limit for SqlCommand),
                             ' replaces the configured timeout for this procedure.
-                            .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Common.Helpers.APSV.DataLayer.GetQueryTimeout(20098))
+                            .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessEventLog_Overnight))
                             .CommandText = pr.ProcName
                             .Parameters.AddRange(ProcParams.ToArray)
                             AddHandler .Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -74,9 +74,9 @@ Namespace Silos.EventStatus
 
                     'assign other variable values
                     ci.CacheItemID = DateTime.Now.Ticks
-                    ci.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16100)
-                    ci.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16100)
-                    ci.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16100)
+                    ci.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetEventStatus)
+                    ci.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetEventStatus)
+                    ci.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetEventStatus)
 
                     'open database connection and fill dataset
                     Dim conn As New Connection

@@ -77,9 +77,9 @@ Public Class API
         ' Two loads in the same tick get the same ID, and CacheExists then reports False for it.
         returnValue.CacheItemID = Date.Now.Ticks
         ' Timeout, expiry and row cap all come from the FailureCategoryByID view settings.
-        returnValue.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17077)
-        returnValue.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(17077)
-        returnValue.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(17077)
+        returnValue.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetFailureCategory)
+        returnValue.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetFailureCategory)
+        returnValue.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetFailureCategory)
 
         Dim connection As New GALROREN.Common.DAL.Framework.Connection
         Dim command As Microsoft.Data.SqlClient.SqlCommand
@@ -214,7 +214,7 @@ Public Class API
       command = New Microsoft.Data.SqlClient.SqlCommand
             command.Connection = connection.Conn
             command.CommandType = CommandType.StoredProcedure
-            command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17081)
+            command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveFailureCategory)
       command.CommandText = returnValue.ProcName
             command.Parameters.AddRange(params.ToArray)
             command.ExecuteNonQuery()
@@ -286,7 +286,7 @@ Public Class API
             command.CommandType = CommandType.StoredProcedure
             ' Delete takes its timeout from the FailureCategory view, while Save uses
             ' FailureCategoryList.
-            command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17075)
+            command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteFailureCategory)
       command.CommandText = returnValue.ProcName
             command.Parameters.AddRange(params.ToArray)
             command.ExecuteNonQuery()

@@ -64,9 +64,9 @@ Public Class API
             If requestItem.MasterData Is Nothing Then
                 ' The tick count is the ID that CacheExists looks up.
                 requestItem.CacheItemID = Now.Ticks
-                requestItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17117)
-                requestItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17117)
-                requestItem.MaxRows = APSV.DataLayer.GetMaxRows(17117)
+                requestItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetFailureCategory_ByServiceItem)
+                requestItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetFailureCategory_ByServiceItem)
+                requestItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetFailureCategory_ByServiceItem)
 
                 Dim conn As New Framework.Connection
                 Dim cmd As SqlCommand

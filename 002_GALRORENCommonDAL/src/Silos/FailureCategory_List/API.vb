@@ -65,9 +65,9 @@ Public Class API
             If requestItem.MasterData Is Nothing Then
                 requestItem.CacheItemID = Now.Ticks
                 ' 17078 is the ID given in the CacheItem summary.
-                requestItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17078)
-                requestItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17078)
-                requestItem.MaxRows = APSV.DataLayer.GetMaxRows(17078)
+                requestItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetFailureCategory_List)
+                requestItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetFailureCategory_List)
+                requestItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetFailureCategory_List)
 
                 Dim conn As New Framework.Connection
                 Dim cmd As SqlCommand

@@ -63,9 +63,9 @@ Public Class API
             If ci.MasterData Is Nothing Then
                 ' The load time in ticks becomes the cache entry ID.
                 ci.CacheItemID = DateTime.Now.Ticks
-                ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16138)
-                ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16138)
-                ci.MaxRows = APSV.DataLayer.GetMaxRows(16138)
+                ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetFailureType)
+                ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetFailureType)
+                ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetFailureType)
                 Dim Con As New Framework.Connection
                 Dim comm As SqlClient.SqlCommand
                 Dim da As New SqlClient.SqlDataAdapter

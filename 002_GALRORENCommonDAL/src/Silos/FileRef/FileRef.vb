@@ -89,9 +89,9 @@ Public Class API
             ' count, which CacheExists looks up later.
             If cacheItemNew.MasterData Is Nothing Then
                 cacheItemNew.CacheItemID = DateTime.Now.Ticks
-                cacheItemNew.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18396)
-                cacheItemNew.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18396)
-                cacheItemNew.MaxRows = APSV.DataLayer.GetMaxRows(18396)
+                cacheItemNew.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetFileRef)
+                cacheItemNew.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetFileRef)
+                cacheItemNew.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetFileRef)
                 Using sqlConnection As New Connection, sqlAdapter As New SqlDataAdapter 'opens the connection
                     Dim sqlCommand As SqlCommand
                     Dim masterDataNew As New DataTable
@@ -185,7 +185,7 @@ Public Class API
                 Dim startTicks As Int64 = DateTime.Now.Ticks
                 Try
                     If Not sqlConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(sqlConnection.ConnectionError)
-                    sqlCommand = New SqlCommand With {.Connection = sqlConnection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(18395), .CommandText = procResult.ProcName}
+                    sqlCommand = New SqlCommand With {.Connection = sqlConnection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveFileRef), .CommandText = procResult.ProcName}
                     sqlCommand.Parameters.AddRange(sqlParameters.ToArray)
                     sqlCommand.ExecuteNonQuery()
                     ' A missing ID is treated as a failed save, so the result is finalised through
@@ -233,7 +233,7 @@ Public Class API
                 Dim startTicks As Int64 = DateTime.Now.Ticks
                 Try
                     If Not sqlConnection.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(sqlConnection.ConnectionError)
-                    sqlCommand = New SqlCommand With {.Connection = sqlConnection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(18397), .CommandText = procResult.ProcName}
+                    sqlCommand = New SqlCommand With {.Connection = sqlConnection.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteFileRef), .CommandText = procResult.ProcName}
                     sqlCommand.Parameters.AddRange(sqlParameters.ToArray)
                     sqlCommand.ExecuteNonQuery()
                     If Not APSV.IsWeb Then

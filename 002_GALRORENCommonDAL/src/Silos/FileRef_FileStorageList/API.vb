@@ -73,9 +73,9 @@ Namespace Silos.FileRef_FileStorageList
 					cacheItem.CacheItemID = DateTime.Now.Ticks
 
 					'Get some needed info from the cache
-					cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22548)
-					cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22548)
-					cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22548)
+					cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetFileRef_FileStorageList)
+					cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetFileRef_FileStorageList)
+					cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetFileRef_FileStorageList)
 
 					Dim Conn As New Connection
 					Dim cmd As SqlCommand

@@ -73,9 +73,9 @@ Namespace Silos.FileRef_OrphanList
 					cacheItem.CacheItemID = DateTime.Now.Ticks
 
 					'Get some needed info from the cache
-					cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18392)
-					cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18392)
-					cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(18392)
+					cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetFileRef_OrphanList)
+					cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetFileRef_OrphanList)
+					cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetFileRef_OrphanList)
 
 					Dim Conn As New Connection
 					Dim cmd As SqlCommand

@@ -56,7 +56,7 @@ Public Class API
 
                 oCommand.Connection = oConnection.Conn
                 oCommand.CommandType = CommandType.StoredProcedure
-                oCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20307)
+                oCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessForeignAssetActionImport_Delete)
                 oCommand.CommandText = procResult.ProcName
                 oCommand.Parameters.AddRange(listParams.ToArray)
 

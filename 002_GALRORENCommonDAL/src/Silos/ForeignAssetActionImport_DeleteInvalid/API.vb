@@ -74,7 +74,7 @@ Namespace Silos.ForeignAssetActionImport_DeleteInvalid
 
 					Cmd.Connection = Conn.Conn
 					Cmd.CommandType = CommandType.StoredProcedure
-					Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20304)
+					Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessForeignAssetActionImport_DeleteInvalid)
 					Cmd.CommandText = retVal.ProcName
 
 					'Add the parameters

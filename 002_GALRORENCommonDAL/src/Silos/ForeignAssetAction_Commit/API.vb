@@ -54,7 +54,7 @@ Public Class API
 
                 oCommand.Connection = oConnection.Conn
                 oCommand.CommandType = CommandType.StoredProcedure
-                oCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20336)
+                oCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessForeignAssetAction_Commit)
                 oCommand.CommandText = procResult.ProcName
                 oCommand.Parameters.AddRange(listParams.ToArray)
 

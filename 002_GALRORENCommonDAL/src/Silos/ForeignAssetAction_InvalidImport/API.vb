@@ -74,9 +74,9 @@ Public Class API
         currentItem.CacheItemID = DateTime.Now.Ticks
         ' One key feeds all three lookups, so timeout, expiry and row cap for this procedure are
         ' configured together.
-        currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20302)
-        currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20302)
-        currentItem.MaxRows = APSV.DataLayer.GetMaxRows(20302)
+        currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetForeignAssetAction_InvalidImport)
+        currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetForeignAssetAction_InvalidImport)
+        currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetForeignAssetAction_InvalidImport)
 
 #Region "Proc call"
         Dim cn As New Connection

@@ -74,9 +74,9 @@ Public Class API
         currentItem.CacheItemID = DateTime.Now.Ticks
         ' One key feeds all three lookups, so timeout, expiry and row cap for this procedure are
         ' configured together.
-        currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20303)
-        currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20303)
-        currentItem.MaxRows = APSV.DataLayer.GetMaxRows(20303)
+        currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetForeignAssetAction_ValidImport)
+        currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetForeignAssetAction_ValidImport)
+        currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetForeignAssetAction_ValidImport)
 
 #Region "Proc call"
         Dim cn As New Connection

@@ -59,9 +59,9 @@ Public Class API
         ' empty.
         currentItem.CacheItemID = DateTime.Now.Ticks
         ' One key feeds all three lookups, so timeout, expiry and row cap are configured together.
-        currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20403)
-        currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20403)
-        currentItem.MaxRows = APSV.DataLayer.GetMaxRows(20403)
+        currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetForeignAssetDecision)
+        currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetForeignAssetDecision)
+        currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetForeignAssetDecision)
 
 #Region "Proc call"
         Dim cn As New Connection

@@ -79,9 +79,9 @@ Namespace Silos.ForeignAssetStatus
 
 					item.CacheItemID = DateTime.Now.Ticks
 					' All three settings are read with the same id, 20321.
-					item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20321)
-					item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20321)
-					item.MaxRows = APSV.DataLayer.GetMaxRows(20321)
+					item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetForeignAssetStatus)
+					item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetForeignAssetStatus)
+					item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetForeignAssetStatus)
 
 					Dim dbConn As New Framework.Connection
 

@@ -75,9 +75,9 @@ Namespace Silos.ForeignAsset_ConsignmentRecipientList
 
           item.CacheItemID = DateTime.Now.Ticks
           ' All three settings use the same id, 20431.
-          item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20431)
-          item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20431)
-          item.MaxRows = APSV.DataLayer.GetMaxRows(20431)
+          item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetForeignAsset_ConsignmentRecipientList)
+          item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetForeignAsset_ConsignmentRecipientList)
+          item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetForeignAsset_ConsignmentRecipientList)
 
           Dim dbConn As New Framework.Connection
 

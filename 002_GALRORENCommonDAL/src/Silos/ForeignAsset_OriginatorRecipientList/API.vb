@@ -87,9 +87,9 @@ Namespace Silos.ForeignAsset_OriginatorRecipientList
                     CacheItem.CacheItemID = DateTime.Now.Ticks
 
                     ' Timeout, expiry and row cap all come from settings keyed by the same id.
-                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20432)
-                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20432)
-                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20432)
+                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetForeignAsset_OriginatorRecipientList)
+                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetForeignAsset_OriginatorRecipientList)
+                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetForeignAsset_OriginatorRecipientList)
 
                     Dim cnCaller As New Connection
                     Dim sqlCmd As SqlCommand

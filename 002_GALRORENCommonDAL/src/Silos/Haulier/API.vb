@@ -85,9 +85,9 @@ Public Class API
             If cachedItem.MasterData Is Nothing Then
                 ' This tick count becomes the key that CacheExists looks up.
                 cachedItem.CacheItemID = Date.Now.Ticks
-                cachedItem.QueryTimeout = DataLayer.GetQueryTimeout(20457)
-                cachedItem.CacheExpiryMins = DataLayer.GetCacheExpiryMins(20457)
-                cachedItem.MaxRows = DataLayer.GetMaxRows(20457)
+                cachedItem.QueryTimeout = DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetHaulier)
+                cachedItem.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetHaulier)
+                cachedItem.MaxRows = DataLayer.GetMaxRows(Enums.DBProcData.usp_GetHaulier)
 
                 Dim connection As New Connection
                 Dim sqlComm As SqlCommand
@@ -209,7 +209,7 @@ Public Class API
                 sqlComm = New SqlCommand() With {
                     .Connection = connection.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = DataLayer.GetQueryTimeout(20458),
+                    .CommandTimeout = DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveHaulier),
                     .CommandText = procResult.ProcName
                 }
 
@@ -274,7 +274,7 @@ Public Class API
                 sqlComm = New SqlCommand() With {
                     .Connection = connection.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = DataLayer.GetQueryTimeout(20456),
+                    .CommandTimeout = DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteHaulier),
                     .CommandText = procResult.ProcName
                 }
 

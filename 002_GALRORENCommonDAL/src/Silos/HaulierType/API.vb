@@ -62,9 +62,9 @@ Namespace Silos.HaulierType
                     CacheItem.CacheItemID = DateTime.Now.Ticks
 
                     ' Timeout, expiry and row cap all come from settings keyed by the same id.
-                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20455)
-                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20455)
-                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20455)
+                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetHaulierType)
+                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetHaulierType)
+                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetHaulierType)
 
                     Dim cnCaller As New Connection
                     Dim sqlCmd As SqlCommand

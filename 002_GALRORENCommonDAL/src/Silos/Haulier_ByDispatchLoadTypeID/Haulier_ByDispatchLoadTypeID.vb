@@ -110,9 +110,9 @@ Namespace Silos.Haulier_ByDispatchLoadTypeID
                     item.CacheItemID = Date.Now.Ticks
                     ' The ID set above is a tick count (100 ns per tick), so two loads in the same
                     ' tick would share an ID and CacheExists would return False for it.
-                    item.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20616)
-                    item.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20616)
-                    item.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20616)
+                    item.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetHaulier_ByDispatchLoadTypeID)
+                    item.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetHaulier_ByDispatchLoadTypeID)
+                    item.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetHaulier_ByDispatchLoadTypeID)
                     Dim cn As New Connection
                     Dim cmd As SqlClient.SqlCommand
                     Dim objDA As New SqlClient.SqlDataAdapter

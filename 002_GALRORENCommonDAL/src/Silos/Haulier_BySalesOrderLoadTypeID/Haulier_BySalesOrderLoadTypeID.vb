@@ -110,9 +110,9 @@ Namespace Silos.Haulier_BySalesOrderLoadTypeID
                     item.CacheItemID = Date.Now.Ticks
                     ' The ID set above is a tick count (100 ns per tick), so two loads in the same
                     ' tick would share an ID and CacheExists would return False for it.
-                    item.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20617)
-                    item.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20617)
-                    item.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20617)
+                    item.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetHaulier_BySalesOrderLoadTypeID)
+                    item.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetHaulier_BySalesOrderLoadTypeID)
+                    item.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetHaulier_BySalesOrderLoadTypeID)
                     Dim cn As New Connection
                     Dim cmd As SqlClient.SqlCommand
                     Dim objDA As New SqlClient.SqlDataAdapter

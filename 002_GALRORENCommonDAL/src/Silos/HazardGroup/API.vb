@@ -79,9 +79,9 @@ Namespace Silos.HazardGroup
                     cacheItem.CacheItemID = Date.Now.Ticks
                     ' All three limits use the same key, so changing it moves timeout, expiry and
                     ' row limit together.
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21534)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21534)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21534)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetHazardGroup)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetHazardGroup)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetHazardGroup)
 
                     ' Create a new connection
                     Dim dbConn As New Connection

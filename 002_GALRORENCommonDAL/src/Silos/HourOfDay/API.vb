@@ -79,9 +79,9 @@ Namespace Silos.HourOfDay
                     cacheItem.CacheItemID = Date.Now.Ticks
                     ' All three limits use the same key, so changing it moves timeout, expiry and
                     ' row limit together.
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16101)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16101)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16101)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetHourOfDay)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetHourOfDay)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetHourOfDay)
 
                     ' Create a new connection
                     Dim dbConn As New Connection

@@ -79,9 +79,9 @@ Namespace Silos.ImportStatus
                     cacheItem.CacheItemID = Date.Now.Ticks
                     ' All three limits use the same key, so changing it moves timeout, expiry and
                     ' row limit together.
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20434)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20434)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20434)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetImportStatus)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetImportStatus)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetImportStatus)
 
                     ' Create a new connection
                     Dim dbConn As New Connection

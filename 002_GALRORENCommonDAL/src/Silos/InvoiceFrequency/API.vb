@@ -70,9 +70,9 @@ Namespace Silos.InvoiceFrequency
                     ' This method adds entries only after MasterData is set, so a cache hit skips
                     ' the query; the ID is the load time in ticks, 10,000,000 per second.
                     cacheEntry.CacheItemID = Date.Now.Ticks
-                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(21649)
-                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(21649)
-                    cacheEntry.MaxRows = DataLayer.GetMaxRows(21649)
+                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetInvoiceFrequency)
+                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetInvoiceFrequency)
+                    cacheEntry.MaxRows = DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetInvoiceFrequency)
 
                     Dim oConnection As New Connection
                     Dim command As SqlCommand

@@ -87,9 +87,9 @@ Namespace Silos.InvoiceLineType
                     ' This method adds entries only after MasterData is set, so a matched hit
                     ' skips the query; the ID is the load time in ticks.
                     cacheEntry.CacheItemID = Date.Now.Ticks
-                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(21535)
-                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(21535)
-                    cacheEntry.MaxRows = DataLayer.GetMaxRows(21535)
+                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetInvoiceLineType)
+                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetInvoiceLineType)
+                    cacheEntry.MaxRows = DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetInvoiceLineType)
 
                     Dim oConnection As New Connection
                     Dim command As SqlCommand

@@ -73,9 +73,9 @@ Namespace Silos.InvoiceLineType_List
                     ' This method adds entries only once MasterData is set, so a hit skips the
                     ' query; the ID is the load time in ticks.
                     cacheEntry.CacheItemID = Date.Now.Ticks
-                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(21543)
-                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(21543)
-                    cacheEntry.MaxRows = DataLayer.GetMaxRows(21543)
+                    cacheEntry.QueryTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetInvoiceLineType_List)
+                    cacheEntry.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetInvoiceLineType_List)
+                    cacheEntry.MaxRows = DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetInvoiceLineType_List)
 
                     Dim oConnection As New Connection
                     Dim command As SqlCommand

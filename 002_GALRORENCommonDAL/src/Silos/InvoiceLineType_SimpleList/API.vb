@@ -62,9 +62,9 @@ Public Class API
       If item.MasterData Is Nothing Then
         'Cache item not found so cache missing
         item.CacheItemID = DateTime.Now.Ticks
-        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21573)
-        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21573)
-        item.MaxRows = APSV.DataLayer.GetMaxRows(21573)
+        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetInvoiceLineType_SimpleList)
+        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetInvoiceLineType_SimpleList)
+        item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetInvoiceLineType_SimpleList)
 
         Dim conn As New Framework.Connection()
         Dim sqlcmd As Microsoft.Data.SqlClient.SqlCommand

@@ -85,9 +85,9 @@ Public Class API
       If item.MasterData Is Nothing Then
         'Cache item not found so cache missing
         item.CacheItemID = DateTime.Now.Ticks
-        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21699)
-        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21699)
-        item.MaxRows = APSV.DataLayer.GetMaxRows(21699)
+        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetInvoiceType)
+        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetInvoiceType)
+        item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetInvoiceType)
 
         Dim conn As New Framework.Connection()
         Dim sqlcmd As Microsoft.Data.SqlClient.SqlCommand

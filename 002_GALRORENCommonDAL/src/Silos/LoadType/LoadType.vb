@@ -116,9 +116,9 @@ Public Class API
                 result.CacheItemID = Date.Now.Ticks
                 ' Settings are read only on a fetch. A cached entry keeps the timeout, expiry and
                 ' row limit it was fetched with.
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20454)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20454)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(20454)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetLoadType)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetLoadType)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetLoadType)
 
                 Dim dao As GALROREN.Common.DAL.Framework.Connection = New GALROREN.Common.DAL.Framework.Connection
                 Dim sqlCMD As Microsoft.Data.SqlClient.SqlCommand

@@ -110,9 +110,9 @@ Public Class API
                 result.CacheItemID = Date.Now.Ticks
                 ' Read only when fetching. A cached entry keeps the timeout, expiry and row limit
                 ' from its own fetch.
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18990)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18990)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(18990)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetLocalDateTime)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetLocalDateTime)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetLocalDateTime)
 
                 Dim dao As GALROREN.Common.DAL.Framework.Connection = New GALROREN.Common.DAL.Framework.Connection
                 Dim sqlCMD As Microsoft.Data.SqlClient.SqlCommand

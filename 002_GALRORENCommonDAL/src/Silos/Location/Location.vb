@@ -85,9 +85,9 @@ Public Class API
                 ' share an id.
                 result.CacheItemID = Date.Now.Ticks
                 ' Read only when fetching. A cached entry keeps the settings from its fetch.
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16142)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16142)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(16142)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetLocation)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetLocation)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetLocation)
 
                 Dim dao As GALROREN.Common.DAL.Framework.Connection = New GALROREN.Common.DAL.Framework.Connection
                 Dim sqlCMD As Microsoft.Data.SqlClient.SqlCommand

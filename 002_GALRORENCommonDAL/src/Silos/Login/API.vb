@@ -66,7 +66,7 @@ Namespace Silos.Login
 
 					cmdProc.Connection = DBConn.Conn
 					cmdProc.CommandType = CommandType.StoredProcedure
-					cmdProc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21277)
+					cmdProc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessLogin)
 
 					cmdProc.CommandText = ProcResult.ProcName
 					cmdProc.Parameters.AddRange(ParamList.ToArray())

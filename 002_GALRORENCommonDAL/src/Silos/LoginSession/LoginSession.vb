@@ -72,9 +72,9 @@ Namespace Silos.LoginSession
 				If CachedData.MasterData Is Nothing Then
 					' Ticks give the item the ID that CacheExists looks up.
 					CachedData.CacheItemID = DateTime.Now.Ticks
-					CachedData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19316)
-					CachedData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19316)
-					CachedData.MaxRows = APSV.DataLayer.GetMaxRows(19316)
+					CachedData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetLoginSession)
+					CachedData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetLoginSession)
+					CachedData.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetLoginSession)
 
 					Dim DBConn As New Framework.Connection
 					Dim cmdProc As SqlClient.SqlCommand

@@ -66,7 +66,7 @@ Namespace Silos.LoginSession_Overnight
 					cmdProc.CommandType = CommandType.StoredProcedure
 
 					If OverrideQueryTimeout Is Nothing Then
-						cmdProc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20099)
+						cmdProc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessLoginSession_Overnight)
 					Else
 						cmdProc.CommandTimeout = OverrideQueryTimeout
 					End If

@@ -67,9 +67,9 @@ Namespace Silos.ManufactureYear
                 If result.MasterData Is Nothing Then
 
                     result.CacheItemID = DateTime.Now.Ticks
-                    result.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16566)
-                    result.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16566)
-                    result.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(16566)
+                    result.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetManufactureYear)
+                    result.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetManufactureYear)
+                    result.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetManufactureYear)
 
                     Dim connection As New DAL.Framework.Connection
                     Dim sqlCommand As SqlClient.SqlCommand

@@ -66,9 +66,9 @@ Public Class API
                 result.CacheItemID = System.DateTime.Now.Ticks
                 ' The same key feeds the timeout, expiry and row cap here; Save and Delete use
                 ' their own keys.
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16180)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16180)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(16180)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetManufacturer)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetManufacturer)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetManufacturer)
                 '---------------------------------------------------------------------
                 Dim oConn As New Connection
                 Dim oCmd As SqlCommand
@@ -184,7 +184,7 @@ Public Class API
                     With oCmd
                         .Connection = oConn.Conn
                         .CommandType = CommandType.StoredProcedure
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16185)
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveManufacturer)
                         .CommandText = result.ProcName
                         .Parameters.AddRange(uspParameters.ToArray)
                     End With
@@ -248,7 +248,7 @@ Public Class API
                     With oCmd
                         .Connection = oConn.Conn
                         .CommandType = CommandType.StoredProcedure
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16173)
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteManufacturer)
                         .CommandText = result.ProcName
                         .Parameters.AddRange(uspParameters.ToArray)
                     End With

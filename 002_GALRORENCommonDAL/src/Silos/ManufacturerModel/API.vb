@@ -127,9 +127,9 @@ Namespace Silos.ManufacturerModel
                     thisItem.CacheItemID = Date.Now.Ticks
                     ' The same key drives timeout, expiry and row limit for this lookup. Save and
                     ' Delete each pass their own key.
-                    thisItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20014)
-                    thisItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20014)
-                    thisItem.MaxRows = APSV.DataLayer.GetMaxRows(20014)
+                    thisItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetManufacturerModel)
+                    thisItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetManufacturerModel)
+                    thisItem.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetManufacturerModel)
 
                     Dim sqlConnection As New Framework.Connection
                     Dim sqlCmd As Microsoft.Data.SqlClient.SqlCommand
@@ -282,7 +282,7 @@ Namespace Silos.ManufacturerModel
                                 {
                                     .Connection = sqlConnection.Conn,
                                     .CommandType = CommandType.StoredProcedure,
-                                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20018),
+                                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveManufacturerModel),
                                     .CommandText = procResult.ProcName
                                 }
                     sqlCmd.Parameters.AddRange(sqlParameters.ToArray())
@@ -364,7 +364,7 @@ Namespace Silos.ManufacturerModel
                                 {
                                     .Connection = sqlConnection.Conn,
                                     .CommandType = CommandType.StoredProcedure,
-                                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20010),
+                                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteManufacturerModel),
                                     .CommandText = procResult.ProcName
                                 }
                     sqlCmd.Parameters.AddRange(sqlParameters.ToArray())

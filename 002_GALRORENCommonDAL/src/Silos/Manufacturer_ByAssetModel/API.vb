@@ -75,9 +75,9 @@ Public Class API
                 With currentResult
                     .CacheItemID = Date.Now.Ticks
                     ' The timeout, expiry and row limit are all looked up with the same key.
-                    .QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20258)
-                    .CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20258)
-                    .MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20258)
+                    .QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetManufacturer_ByAssetModel)
+                    .CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetManufacturer_ByAssetModel)
+                    .MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetManufacturer_ByAssetModel)
                 End With
                 Dim objConn As New Framework.Connection
                 Dim sqlda As New SqlDataAdapter

@@ -77,9 +77,9 @@ Public Class API
                 With currentResult
                     .CacheItemID = Date.Now.Ticks
                     ' All three settings are looked up with the same key.
-                    .QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20049)
-                    .CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20049)
-                    .MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20049)
+                    .QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetManufacturer_ByModelGroupOrAssetModel)
+                    .CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetManufacturer_ByModelGroupOrAssetModel)
+                    .MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetManufacturer_ByModelGroupOrAssetModel)
                 End With
                 Dim objConn As New Framework.Connection
                 Dim sqlda As New SqlDataAdapter

@@ -57,9 +57,9 @@ Namespace Silos.Manufacturer_InclUnknown
                 If result.MasterData Is Nothing Then
 
                     result.CacheItemID = DateTime.Now.Ticks
-                    result.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20101)
-                    result.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20101)
-                    result.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20101)
+                    result.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetManufacturer_InclUnknown)
+                    result.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetManufacturer_InclUnknown)
+                    result.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetManufacturer_InclUnknown)
 
                     Dim connection As New DAL.Framework.Connection
                     Dim sqlCommand As SqlClient.SqlCommand

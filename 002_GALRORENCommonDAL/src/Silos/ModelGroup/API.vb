@@ -77,9 +77,9 @@ Public Class API
                 'CreateNew
                 cache.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry minutes and row cap all come from settings under the same key.
-                cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21464)
-                cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21464)
-                cache.MaxRows = APSV.DataLayer.GetMaxRows(21464)
+                cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetModelGroup)
+                cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetModelGroup)
+                cache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetModelGroup)
                 Dim cn As New Connection()
                 Dim sc As SqlCommand
                 Dim sda As New SqlDataAdapter
@@ -179,7 +179,7 @@ Public Class API
 
             Try
                 If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(cn.ConnectionError)
-                sc = New SqlCommand With {.Connection = cn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21466), .CommandText = pr.ProcName}
+                sc = New SqlCommand With {.Connection = cn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveModelGroup), .CommandText = pr.ProcName}
                 sc.Parameters.AddRange(sqlparams.ToArray)
                 sc.ExecuteNonQuery()
                 '########################################################
@@ -234,7 +234,7 @@ Public Class API
 
             Try
                 If Not cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(cn.ConnectionError)
-                Dim sc As New SqlCommand With {.Connection = cn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21462), .CommandText = pr.ProcName}
+                Dim sc As New SqlCommand With {.Connection = cn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteModelGroup), .CommandText = pr.ProcName}
                 sc.Parameters.AddRange(sqlparams.ToArray)
                 sc.ExecuteNonQuery()
                 '########################################################

@@ -92,9 +92,9 @@ Namespace Silos.ModelGroupItem
                     ' Ticks give an id that CacheExists can look up. Two loads in the same tick
                     ' would share an id.
                     lItem.CacheItemID = DateTime.Now.Ticks
-                    lItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21465)
-                    lItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21465)
-                    lItem.MaxRows = APSV.DataLayer.GetMaxRows(21465)
+                    lItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetModelGroupItem)
+                    lItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetModelGroupItem)
+                    lItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetModelGroupItem)
 
                     Dim lConn As New Framework.Connection
                     Dim lCmd As SqlClient.SqlCommand
@@ -209,7 +209,7 @@ Namespace Silos.ModelGroupItem
                     lCmd = New SqlClient.SqlCommand With {
                         .Connection = lConn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21467),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveModelGroupItem),
                         .CommandText = lProcResult.ProcName
                     }
 
@@ -286,7 +286,7 @@ Namespace Silos.ModelGroupItem
                     lCmd = New SqlClient.SqlCommand With {
                         .Connection = lConn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21463),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteModelGroupItem),
                         .CommandText = lProcResult.ProcName
                     }
 

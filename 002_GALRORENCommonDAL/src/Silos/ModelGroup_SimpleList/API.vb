@@ -98,9 +98,9 @@ Public Class API
                 ' The current tick count serves as the entry ID.
                 response.CacheItemID = System.DateTime.Now.Ticks
                 ' All three settings are read under the same key.
-                response.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22541)
-                response.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22541)
-                response.MaxRows = APSV.DataLayer.GetMaxRows(22541)
+                response.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetModelGroup_SimpleList)
+                response.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetModelGroup_SimpleList)
+                response.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetModelGroup_SimpleList)
 
                 Dim dbConnection = New Connection: Dim sc As Microsoft.Data.SqlClient.SqlCommand : Dim sda As New Microsoft.Data.SqlClient.SqlDataAdapter : Dim ds As New DataTable : Dim startTimeTicks As Long = System.DateTime.Now.Ticks
                 response.Parameters = response.SQLParameters

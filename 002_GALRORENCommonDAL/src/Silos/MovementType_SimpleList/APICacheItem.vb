@@ -71,9 +71,9 @@ Partial Public Class API
         ' CacheExists looks items up by this ID.
         IR.CacheItemID = Date.Now.Ticks
         ' Timeout, expiry and row limit are all read with the same key.
-        IR.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20698)
-        IR.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20698)
-        IR.MaxRows = APSV.DataLayer.GetMaxRows(20698)
+        IR.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovementType_SimpleList)
+        IR.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovementType_SimpleList)
+        IR.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovementType_SimpleList)
 
         Dim Conn = New Connection
 

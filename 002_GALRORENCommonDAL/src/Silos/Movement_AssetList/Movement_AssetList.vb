@@ -80,9 +80,9 @@ Namespace Silos.Movement_AssetList
                 If _cacheItem.MasterData Is Nothing Then
 
                     _cacheItem.CacheItemID = DateTime.Now.Ticks
-                    _cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19680)
-                    _cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19680)
-                    _cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19680)
+                    _cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovement_AssetList)
+                    _cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovement_AssetList)
+                    _cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovement_AssetList)
 
                     Dim connection = New Connection()
                     Dim command As SqlCommand

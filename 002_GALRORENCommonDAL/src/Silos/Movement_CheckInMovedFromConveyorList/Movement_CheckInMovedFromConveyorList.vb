@@ -75,9 +75,9 @@ Namespace Silos.Movement_CheckInMovedFromConveyorList
                 If _cacheItem.MasterData Is Nothing Then
 
                     _cacheItem.CacheItemID = DateTime.Now.Ticks
-                    _cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22065)
-                    _cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22065)
-                    _cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22065)
+                    _cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovement_CheckInMovedFromConveyorList)
+                    _cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovement_CheckInMovedFromConveyorList)
+                    _cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovement_CheckInMovedFromConveyorList)
 
                     Dim connection = New Connection()
                     Dim command As SqlCommand

@@ -96,9 +96,9 @@ Namespace Silos.Movement_CheckInMovedFromConveyorWebList
         If cacheItem.MasterData Is Nothing Then
           cacheItem.CacheItemID = DateTime.Now.Ticks
           ' All three settings use the same key, so they must change together.
-          cacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22090)
-          cacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22090)
-          cacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22090)
+          cacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovement_CheckInMovedFromConveyorWebList)
+          cacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovement_CheckInMovedFromConveyorWebList)
+          cacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovement_CheckInMovedFromConveyorWebList)
           Dim conn As New Framework.Connection, sqlCommand As SqlClient.SqlCommand, sqlDataAdaptor As New SqlClient.SqlDataAdapter, dt As New DataTable
           t0 = DateTime.Now.Ticks
           ' Each read of SQLParameters builds new objects. That keeps this list apart from the one

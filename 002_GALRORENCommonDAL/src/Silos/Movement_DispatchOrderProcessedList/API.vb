@@ -73,9 +73,9 @@ Namespace Silos.Movement_DispatchOrderProcessedList
         If cacheItem.MasterData Is Nothing Then
           cacheItem.CacheItemID = DateTime.Now.Ticks
           ' All three settings use the same key, so they must change together.
-          cacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20680)
-          cacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20680)
-          cacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20680)
+          cacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovement_DispatchOrderProcessedList)
+          cacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovement_DispatchOrderProcessedList)
+          cacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovement_DispatchOrderProcessedList)
           Dim conn As New Framework.Connection, sqlCommand As SqlClient.SqlCommand, sqlDataAdapter As New SqlClient.SqlDataAdapter, dt As New DataTable
           t0 = DateTime.Now.Ticks
           ' Each read builds new parameter objects, so the stored list and the command's list stay

@@ -143,9 +143,9 @@ Namespace Silos.Movement_DispatchOrderProcessedWebList
                     ' Two fetches in the same tick get the same ID.
                     result.CacheItemID = DateTime.Now.Ticks
                     ' One settings key drives the timeout, expiry and row limit for this list.
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22104)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22104)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(22104)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovement_DispatchOrderProcessedWebList)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovement_DispatchOrderProcessedWebList)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovement_DispatchOrderProcessedWebList)
 
                     Dim conn As New DAL.Framework.Connection
                     Dim cmd As SqlCommand

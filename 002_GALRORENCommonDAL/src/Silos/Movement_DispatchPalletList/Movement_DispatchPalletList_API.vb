@@ -117,9 +117,9 @@ Namespace Silos.Movement_DispatchPalletList
                     result.CacheItemID = DateTime.Now.Ticks
                     ' The same settings key supplies the timeout, expiry and row limit for this
                     ' list.
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20717)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20717)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(20717)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovement_DispatchPalletList)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovement_DispatchPalletList)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovement_DispatchPalletList)
 
                     Dim conn As New DAL.Framework.Connection
                     Dim cmd As SqlCommand

@@ -184,9 +184,9 @@ Function [Get](Optional ByVal AddedFromDate As DateTime? = Nothing, _
             'Get the Data from the database
             CItem.CacheItemID = DateTime.Now.Ticks
             ' All three settings are read with the same key.
-            CItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20696)
-            CItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20696)
-            CItem.MaxRows = APSV.DataLayer.GetMaxRows(20696)
+            CItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovement_List)
+            CItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovement_List)
+            CItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovement_List)
             Dim DBConn As New Connection
             Dim cmd As SqlCommand
             Dim adp As New SqlDataAdapter

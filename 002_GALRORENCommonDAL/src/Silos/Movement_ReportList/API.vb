@@ -114,9 +114,9 @@ Namespace Silos.Movement_ReportList
 
                     ' Ticks count 100 ns intervals, so later fetches get larger IDs.
                     item.CacheItemID = Date.Now.Ticks
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20767)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20767)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(20767)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovement_ReportList)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovement_ReportList)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovement_ReportList)
                     Dim cn = New Framework.Connection
                     Dim cmd As SqlCommand
                     Dim da = New SqlDataAdapter

@@ -89,9 +89,9 @@ Public Class API
       If CacheItem.MasterData Is Nothing Then
         ' Load time in ticks. Items loaded in the same tick share an ID.
         CacheItem.CacheItemID = DateTime.Now.Ticks
-        CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20188)
-        CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20188)
-        CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20188)
+        CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovement_StockCageAssetList)
+        CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovement_StockCageAssetList)
+        CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovement_StockCageAssetList)
         Dim c As New Connection
         Dim da As New SqlDataAdapter
         Dim dt As New DataTable

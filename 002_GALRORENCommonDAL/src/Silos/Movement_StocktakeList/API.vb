@@ -90,9 +90,9 @@ Public Class API
       If CacheItem.MasterData Is Nothing Then
         ' Load time in ticks. Items loaded in the same tick share an ID.
         CacheItem.CacheItemID = DateTime.Now.Ticks
-        CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20806)
-        CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20806)
-        CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20806)
+        CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetMovement_StocktakeList)
+        CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetMovement_StocktakeList)
+        CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetMovement_StocktakeList)
         Dim c As New Connection
         Dim da As New SqlDataAdapter
         Dim dt As New DataTable

@@ -78,9 +78,9 @@ Namespace Silos.NominalCode
 
           'Do query and cache the results
           ci.CacheItemID = DateTime.Now.Ticks
-          ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21585)
-          ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21585)
-          ci.MaxRows = APSV.DataLayer.GetMaxRows(21585)
+          ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetNominalCode)
+          ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetNominalCode)
+          ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetNominalCode)
 
           Dim conn As New Connection
           Dim cmd As SqlCommand
@@ -186,7 +186,7 @@ Namespace Silos.NominalCode
             Throw New Exception(conn.ConnectionError)
           End If
 
-          cmd = New SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21586), .CommandText = pr.ProcName}
+          cmd = New SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveNominalCode), .CommandText = pr.ProcName}
           cmd.Parameters.AddRange(Parameters.ToArray)
 
           cmd.ExecuteNonQuery()
@@ -247,7 +247,7 @@ Namespace Silos.NominalCode
             Throw New Exception(conn.ConnectionError)
           End If
 
-          cmd = New SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21587), .CommandText = pr.ProcName}
+          cmd = New SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteNominalCode), .CommandText = pr.ProcName}
           cmd.Parameters.AddRange(Parameters.ToArray)
 
           cmd.ExecuteNonQuery()

@@ -49,7 +49,7 @@ Namespace Silos.Overnight
                     cmdProc.CommandType = CommandType.StoredProcedure
                     ' A supplied override, including 0 (no limit in SqlClient), always wins over
                     ' the configured timeout.
-                    cmdProc.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(20215), OverrideQueryTimeout)
+                    cmdProc.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessOvernight), OverrideQueryTimeout)
                     cmdProc.CommandText = result.ProcName
                     cmdProc.Parameters.AddRange(procParams.ToArray)
                     ' Attached after opening and before executing, so every server message from

@@ -94,9 +94,9 @@ Namespace Silos.PermissionType
 				'If there is no master data (if we did not get a cache hit), then get new data
 				If item.MasterData Is Nothing Then
 					item.CacheItemID = Now().Ticks
-					item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16059)
-					item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16059)
-					item.MaxRows = APSV.DataLayer.GetMaxRows(16059)
+					item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetPermissionType)
+					item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetPermissionType)
+					item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetPermissionType)
 					Dim sqlConnection As New Connection
 					Dim sqlCommand As SqlClient.SqlCommand
 					Dim sqlAdapter As New SqlClient.SqlDataAdapter

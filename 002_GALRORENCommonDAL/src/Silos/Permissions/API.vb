@@ -79,13 +79,13 @@ Public Class API
 				cacheEntry.CacheItemID = Date.Now.Ticks
 
 				'get the timeout for this query from the config file
-				cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16058)
+				cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetPermissions)
 
 				'get the cache expiry mins for this query from the config file
-				cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16058)
+				cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetPermissions)
 
 				'get the max number of rows that will be cached for this query from the config file
-				cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(16058)
+				cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetPermissions)
 
 				'create the Connection object
 				Dim Conn As New Connection

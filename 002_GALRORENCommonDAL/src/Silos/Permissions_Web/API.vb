@@ -92,13 +92,13 @@ Public Class API
 				cacheEntry.CacheItemID = Date.Now.Ticks
 
 				'get the timeout for this query from the config file
-				cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18381)
+				cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetPermissions_Web)
 
 				'get the cache expiry mins for this query from the config file
-				cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18381)
+				cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetPermissions_Web)
 
 				'get the max number of rows that will be cached for this query from the config file
-				cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(18381)
+				cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetPermissions_Web)
 
 				'create the Connection object
 				Dim Conn As New Connection

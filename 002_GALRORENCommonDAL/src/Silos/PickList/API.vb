@@ -87,9 +87,9 @@ Namespace Silos.PickList
           cacheItem.CacheItemID = Date.Now.Ticks
           ' All three read settings share one key, which is a different key from the one the save
           ' timeout uses.
-          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20439)
-          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20439)
-          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20439)
+          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetPickList)
+          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetPickList)
+          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetPickList)
 
           'Fetch
           Dim accessLayer As New Connection
@@ -198,7 +198,7 @@ Namespace Silos.PickList
         Try
 
           If Not accessLayer.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(accessLayer.ConnectionError)
-          sqlCommand = New SqlClient.SqlCommand With {.Connection = accessLayer.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20437), .CommandText = procResult.ProcName}
+          sqlCommand = New SqlClient.SqlCommand With {.Connection = accessLayer.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SavePickList), .CommandText = procResult.ProcName}
           sqlCommand.Parameters.AddRange(parameters.ToArray)
           sqlCommand.ExecuteNonQuery()
           ' A DBNull output is treated as a failure and reported through Finalise like any other

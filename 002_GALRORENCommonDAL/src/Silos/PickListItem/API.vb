@@ -59,9 +59,9 @@ Public Class API
 			' only on a cache miss.
 			If item.MasterData Is Nothing Then
 				item.CacheItemID = Date.Now.Ticks
-				item.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20440)
-				item.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20440)
-				item.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20440)
+				item.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetPickListItem)
+				item.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetPickListItem)
+				item.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetPickListItem)
 				Dim connection As New GALROREN.Common.DAL.Framework.Connection
 				Dim sqlAdaptor As New SqlClient.SqlDataAdapter
 				Dim tableRet As New DataTable
@@ -162,7 +162,7 @@ Public Class API
 				Dim cmd As New SqlClient.SqlCommand() With {
 					.Connection = connection.Conn,
 					.CommandType = CommandType.StoredProcedure,
-					.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20442),
+					.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_SavePickListItem),
 					.CommandText = ret.ProcName}
 
 				cmd.Parameters.AddRange(returns.ToArray)

@@ -66,9 +66,9 @@ Namespace Silos.PickListItemStatus
 				'If there is no master data (if we did not get a cache hit), then get new data
 				If item.MasterData Is Nothing Then
 					item.CacheItemID = Now().Ticks
-					item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20501)
-					item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20501)
-					item.MaxRows = APSV.DataLayer.GetMaxRows(20501)
+					item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetPickListItemStatus)
+					item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetPickListItemStatus)
+					item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetPickListItemStatus)
 					Dim sqlConnection As New Connection
 					Dim sqlCommand As SqlClient.SqlCommand
 					Dim sqlAdapter As New SqlClient.SqlDataAdapter

@@ -49,7 +49,7 @@ Namespace Silos.PickListItem_Abort
 					End If
 					lDBCmd.Connection = lDBConn.Conn
 					lDBCmd.CommandType = CommandType.StoredProcedure
-					lDBCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20498)
+					lDBCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessPickListItem_Abort)
 					lDBCmd.CommandText = lProcResult.ProcName
 					lDBCmd.Parameters.AddRange(lParameters.ToArray)
 					'

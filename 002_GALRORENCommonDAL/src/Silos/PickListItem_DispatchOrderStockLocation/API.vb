@@ -68,9 +68,9 @@ Namespace Silos.PickListItem_DispatchOrderStockLocation
 					' The tick count becomes the ID checked by CacheExists. The same key is passed
 					' to the timeout, expiry and row limit lookups.
 					lCacheItem.CacheItemID = Date.Now.Ticks
-					lCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20797)
-					lCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20797)
-					lCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20797)
+					lCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetPickListItem_DispatchOrderStockLocation)
+					lCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetPickListItem_DispatchOrderStockLocation)
+					lCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetPickListItem_DispatchOrderStockLocation)
 #End Region
 					Dim lDBConn As New Framework.Connection()
 					Dim lDBCmd As Microsoft.Data.SqlClient.SqlCommand

@@ -69,9 +69,9 @@ Namespace Silos.PickListItem_List
 					' The tick count becomes the ID checked by CacheExists. The same key is passed
 					' to all three settings lookups.
 					lCacheItem.CacheItemID = Date.Now.Ticks
-					lCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20495)
-					lCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20495)
-					lCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20495)
+					lCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetPickListItem_List)
+					lCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetPickListItem_List)
+					lCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetPickListItem_List)
 #End Region
 					Dim lDBConn As New Framework.Connection()
 					Dim lDBCmd As Microsoft.Data.SqlClient.SqlCommand

@@ -88,7 +88,7 @@ Public Class API
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
 
-                cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20492)
+                cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessPickListItem_Missing)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(parameters.ToArray)
 

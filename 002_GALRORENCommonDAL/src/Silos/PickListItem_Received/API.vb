@@ -87,7 +87,7 @@ Public Class API
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
 
-                cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20500)
+                cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessPickListItem_Received)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(parameters.ToArray)
 

@@ -79,9 +79,9 @@ Namespace Silos.PickListStatus
           'Initialise
           cacheItem.CacheItemID = Date.Now.Ticks
           ' All three settings are read with the same key.
-          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20463)
-          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20463)
-          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20463)
+          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetPickListStatus)
+          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetPickListStatus)
+          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetPickListStatus)
 
           'Fetch
           Dim accessLayer As New Connection

@@ -72,7 +72,7 @@ Namespace Silos.PickList_Abort
 
                     Command.Connection = dbConnection.Conn
                     Command.CommandType = CommandType.StoredProcedure
-                    Command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20497)
+                    Command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessPickList_Abort)
                     Command.CommandText = pr.ProcName
                     Command.Parameters.AddRange(pms.ToArray)
 

@@ -72,7 +72,7 @@ Namespace Silos.PickList_Cancel
 
                     Command.Connection = dbConnection.Conn
                     Command.CommandType = CommandType.StoredProcedure
-                    Command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20464)
+                    Command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessPickList_Cancel)
                     Command.CommandText = pr.ProcName
                     Command.Parameters.AddRange(pms.ToArray)
 

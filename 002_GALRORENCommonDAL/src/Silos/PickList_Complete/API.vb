@@ -72,7 +72,7 @@ Namespace Silos.PickList_Complete
 
                     Command.Connection = dbConnection.Conn
                     Command.CommandType = CommandType.StoredProcedure
-                    Command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20496)
+                    Command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessPickList_Complete)
                     Command.CommandText = pr.ProcName
                     Command.Parameters.AddRange(pms.ToArray)
 

@@ -79,7 +79,7 @@ Partial Public Class API
 
                 _SqlCmd.Connection = _SQLConn.Conn
                 _SqlCmd.CommandType = CommandType.StoredProcedure
-                _SqlCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20445)
+                _SqlCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessPickList_Confirm)
                 _SqlCmd.CommandText = ProcResult.ProcName
                 _SqlCmd.Parameters.AddRange(ParamsList.ToArray)
                 ' Collects the informational messages SQL Server sends while the procedure runs.

@@ -128,13 +128,13 @@ Partial Public Class API
                 _ReturnItem.CacheItemID = Date.Now.Ticks
 
                 ' Set the query timeout
-                _ReturnItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20438)
+                _ReturnItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetPickList_List)
 
                 ' Set the cache expiry
-                _ReturnItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20438)
+                _ReturnItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetPickList_List)
 
                 ' Set the max row data limit if applicable
-                _ReturnItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20438)
+                _ReturnItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetPickList_List)
 
                 ' Create connection from current user
                 Dim _SQLConn As New Framework.Connection

@@ -71,7 +71,7 @@ Namespace Silos.RefreshIndexes
 
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(16047), OverrideQueryTimeout)
+                    cmd.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Admin_ProcessRefreshIndexes), OverrideQueryTimeout)
                     cmd.CommandText = ResultDataSet.ProcName
                     cmd.Parameters.AddRange(parameters.ToArray())
                     ' Attached before ExecuteNonQuery so messages the procedure prints are

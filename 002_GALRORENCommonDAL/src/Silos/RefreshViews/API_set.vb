@@ -71,7 +71,7 @@ Namespace Silos.RefreshViews
 
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16048)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_Admin_ProcessRefreshViews)
                     cmd.CommandText = ResultDataSet.ProcName
                     cmd.Parameters.AddRange(parameters.ToArray())
                     ' Hooked up before the procedure runs, or its printed messages would be lost.

@@ -74,9 +74,9 @@ Public Class API
 
 				'no exact match found; must hit the database
 				APIItem.CacheItemID = Now.Ticks
-				APIItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16102)
-				APIItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16102)
-				APIItem.MaxRows = APSV.DataLayer.GetMaxRows(16102)
+				APIItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetRemoteServer)
+				APIItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetRemoteServer)
+				APIItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetRemoteServer)
 
 				Dim DBConn As New Framework.Connection
 				Dim SqlCmd As SqlCommand
@@ -206,7 +206,7 @@ Public Class API
 
 				SqlCmd = New SqlCommand With {.Connection = DBConn.Conn,
 									.CommandType = CommandType.StoredProcedure,
-									.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16121),
+									.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_SaveRemoteServer),
 									.CommandText = SaveProcResult.ProcName}
 
 				SqlCmd.Parameters.AddRange(Params.ToArray)
@@ -279,7 +279,7 @@ Public Class API
 
 				SqlCmd = New SqlCommand With {.Connection = DBConn.Conn,
 																			.CommandType = CommandType.StoredProcedure,
-																			.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16083),
+																			.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_DeleteRemoteServer),
 																			.CommandText = DeleteProcResult.ProcName}
 
 				SqlCmd.Parameters.AddRange(Params.ToArray)

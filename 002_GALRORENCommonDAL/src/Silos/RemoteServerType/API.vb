@@ -56,9 +56,9 @@ Public Class API
 
 				'no exact match found; must hit the database
 				APIItem.CacheItemID = Now.Ticks
-				APIItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16103)
-				APIItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16103)
-				APIItem.MaxRows = APSV.DataLayer.GetMaxRows(16103)
+				APIItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetRemoteServerType)
+				APIItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetRemoteServerType)
+				APIItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetRemoteServerType)
 
 				Dim DBConn As New Framework.Connection
 				Dim SqlCmd As SqlCommand

@@ -66,9 +66,9 @@ Public Class API
         If retVal.MasterData Is Nothing Then
           ' Two loads in the same tick get the same id.
           retVal.CacheItemID = Date.Now.Ticks
-          retVal.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21555)
-          retVal.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21555)
-          retVal.MaxRows = APSV.DataLayer.GetMaxRows(21555)
+          retVal.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetRemoteServer_UpdateScript)
+          retVal.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetRemoteServer_UpdateScript)
+          retVal.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetRemoteServer_UpdateScript)
 
           Dim conn As New Connection
           Dim sc_Cmd As SqlClient.SqlCommand

@@ -91,9 +91,9 @@ Namespace Silos.RepatAssetAction
                     returnVal.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row cap are looked up only when a fresh query is needed.
                     ' A reused cache item keeps the values it was created with.
-                    returnVal.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20372)
-                    returnVal.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20372)
-                    returnVal.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20372)
+                    returnVal.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetRepatAssetAction)
+                    returnVal.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetRepatAssetAction)
+                    returnVal.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetRepatAssetAction)
 
                     ' setup the db connection and command objects
                     Dim conn As New Framework.Connection
@@ -264,7 +264,7 @@ Namespace Silos.RepatAssetAction
                     sqlCmd = New SqlClient.SqlCommand With {
                         .Connection = conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20373),
+                        .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveRepatAssetAction),
                         .CommandText = procResult.ProcName
                     }
 
@@ -375,7 +375,7 @@ Namespace Silos.RepatAssetAction
                     sqlCmd = New SqlClient.SqlCommand With {
                         .Connection = conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20420),
+                        .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteRepatAssetAction),
                         .CommandText = procResult.ProcName
                     }
 

@@ -95,9 +95,9 @@ Namespace Silos.RepatAssetActionFile
 					' This tick value is the id that CacheExists looks up later.
 					item.CacheItemID = Date.Now.Ticks
 					' Timeout, expiry and row cap are all read with the same key, 20410.
-					item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20410)
-					item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20410)
-					item.MaxRows = APSV.DataLayer.GetMaxRows(20410)
+					item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetRepatAssetActionFile)
+					item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetRepatAssetActionFile)
+					item.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetRepatAssetActionFile)
 
 					Dim conn As New Connection
 
@@ -236,7 +236,7 @@ Namespace Silos.RepatAssetActionFile
 					SQLCommand = New SqlCommand With {
 						.Connection = conn.Conn,
 						.CommandType = CommandType.StoredProcedure,
-						.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20411),
+						.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveRepatAssetActionFile),
 						.CommandText = result.ProcName
 					}
 
@@ -318,7 +318,7 @@ Namespace Silos.RepatAssetActionFile
 					SQLCommand = New SqlCommand With {
 						.Connection = conn.Conn,
 						.CommandType = CommandType.StoredProcedure,
-						.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20409),
+						.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteRepatAssetActionFile),
 						.CommandText = result.ProcName
 					}
 

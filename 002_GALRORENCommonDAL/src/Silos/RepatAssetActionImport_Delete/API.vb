@@ -98,7 +98,7 @@ Namespace Silos.RepatAssetActionImport_Delete
                     ' setup the command object
                     sqlCmd.Connection = conn.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
-                    sqlCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20357)
+                    sqlCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessRepatAssetActionImport_Delete)
                     sqlCmd.CommandText = procResult.ProcName
 
                     ' assign the parameters

@@ -87,7 +87,7 @@ Namespace Silos.RepatAssetActionImport_DeleteInvalid
 
 					SQLCommand.Connection = conn.Conn
 					SQLCommand.CommandType = CommandType.StoredProcedure
-					SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20358)
+					SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessRepatAssetActionImport_DeleteInvalid)
 					SQLCommand.CommandText = result.ProcName
 					SQLCommand.Parameters.AddRange(params.ToArray)
 

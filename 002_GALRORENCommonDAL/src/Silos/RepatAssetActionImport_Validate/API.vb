@@ -98,7 +98,7 @@ Namespace Silos.RepatAssetActionImport_Validate
                     ' setup the command object
                     sqlCmd.Connection = conn.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
-                    sqlCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20359)
+                    sqlCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessRepatAssetActionImport_Validate)
                     sqlCmd.CommandText = procResult.ProcName
 
                     ' assign the parameters

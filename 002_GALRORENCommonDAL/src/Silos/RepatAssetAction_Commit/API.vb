@@ -57,7 +57,7 @@ Public Class API
                 End If
                 sqlCmd.Connection = dalReturn.Conn
                 sqlCmd.CommandType = CommandType.StoredProcedure
-                sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20356)
+                sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessRepatAssetAction_Commit)
                 sqlCmd.CommandText = procResult.ProcName
                 sqlCmd.Parameters.AddRange(SQLParameters.ToArray)
                 AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

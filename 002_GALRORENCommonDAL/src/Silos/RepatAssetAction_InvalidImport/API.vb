@@ -63,9 +63,9 @@ gotCacheItem:
         If ci.MasterData Is Nothing Then
           ' The same key selects the timeout, the expiry and the row cap.
           ci.CacheItemID = System.DateTime.Now.Ticks
-          ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20352)
-          ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20352)
-          ci.MaxRows = APSV.DataLayer.GetMaxRows(20352)
+          ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetRepatAssetAction_InvalidImport)
+          ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetRepatAssetAction_InvalidImport)
+          ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetRepatAssetAction_InvalidImport)
 
 
           Dim DBConn As New GALROREN.Common.DAL.Framework.Connection

@@ -71,9 +71,9 @@ gotCacheItem:
         If ci.MasterData Is Nothing Then
           ci.CacheItemID = System.DateTime.Now.Ticks
           ' The same key selects the timeout, the expiry and the row cap.
-          ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20412)
-          ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20412)
-          ci.MaxRows = APSV.DataLayer.GetMaxRows(20412)
+          ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetRepatAssetAction_List)
+          ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetRepatAssetAction_List)
+          ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetRepatAssetAction_List)
 
 
           Dim DBConn As New GALROREN.Common.DAL.Framework.Connection

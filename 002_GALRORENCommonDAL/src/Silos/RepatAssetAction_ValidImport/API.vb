@@ -56,10 +56,10 @@ Public Class API
             ' MasterData is still Nothing only when no cached item matched.
             If otpt.MasterData Is Nothing Then
                 otpt.CacheItemID = Date.Now.Ticks
-                otpt.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20353)
-                otpt.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20353)
+                otpt.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetRepatAssetAction_ValidImport)
+                otpt.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetRepatAssetAction_ValidImport)
 
-                otpt.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20353)
+                otpt.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetRepatAssetAction_ValidImport)
 
                 Dim conn As New GALROREN.Common.DAL.Framework.Connection
                 Dim cmd As Microsoft.Data.SqlClient.SqlCommand

@@ -58,10 +58,10 @@ Public Class API
 
             If otpt.MasterData Is Nothing Then
                 otpt.CacheItemID = Date.Now.Ticks
-                otpt.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20377)
-                otpt.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20377)
+                otpt.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetRepatAssetAllOwner_RecipientList)
+                otpt.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetRepatAssetAllOwner_RecipientList)
 
-                otpt.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20377)
+                otpt.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetRepatAssetAllOwner_RecipientList)
 
                 Dim conn As New GALROREN.Common.DAL.Framework.Connection
                 Dim cmd As Microsoft.Data.SqlClient.SqlCommand

@@ -60,9 +60,9 @@ Public Class API
                 If FoundCacheItem.MasterData Is Nothing Then
                     ' The load time in ticks becomes the ID that CacheExists looks up.
                     FoundCacheItem.CacheItemID = DateTime.Now.Ticks
-                    FoundCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20404)
-                    FoundCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20404)
-                    FoundCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20404)
+                    FoundCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetRepatAssetDecision)
+                    FoundCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetRepatAssetDecision)
+                    FoundCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetRepatAssetDecision)
                     Dim dbConn As New GALROREN.Common.DAL.Framework.Connection()
                     Dim cmd As SqlCommand
                     Dim adapter As SqlDataAdapter = New SqlDataAdapter()

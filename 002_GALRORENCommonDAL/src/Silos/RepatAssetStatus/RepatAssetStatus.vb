@@ -48,9 +48,9 @@ Public Class API
                 If FoundCacheItem.MasterData Is Nothing Then
                     ' Ticks at load time serve as the ID checked by CacheExists.
                     FoundCacheItem.CacheItemID = DateTime.Now.Ticks
-                    FoundCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20374)
-                    FoundCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20374)
-                    FoundCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20374)
+                    FoundCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetRepatAssetStatus)
+                    FoundCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetRepatAssetStatus)
+                    FoundCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetRepatAssetStatus)
                     Dim dbConn As New GALROREN.Common.DAL.Framework.Connection()
                     Dim cmd As SqlCommand
                     Dim adapter As SqlDataAdapter = New SqlDataAdapter()

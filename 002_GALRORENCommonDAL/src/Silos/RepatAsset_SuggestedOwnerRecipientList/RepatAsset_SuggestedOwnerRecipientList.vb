@@ -64,9 +64,9 @@ Public Class API
                 If FoundCacheItem.MasterData Is Nothing Then
                     ' The ticks at load time become the ID CacheExists matches on.
                     FoundCacheItem.CacheItemID = DateTime.Now.Ticks
-                    FoundCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20433)
-                    FoundCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20433)
-                    FoundCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20433)
+                    FoundCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetRepatAsset_SuggestedOwnerRecipientList)
+                    FoundCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetRepatAsset_SuggestedOwnerRecipientList)
+                    FoundCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetRepatAsset_SuggestedOwnerRecipientList)
                     Dim dbConn As New GALROREN.Common.DAL.Framework.Connection()
                     Dim cmd As SqlCommand
                     Dim adapter As SqlDataAdapter = New SqlDataAdapter()

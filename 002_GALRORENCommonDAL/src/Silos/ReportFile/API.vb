@@ -171,9 +171,9 @@ Namespace Silos.ReportFile
 
           'query
           ci.CacheItemID = DateTime.Now.Ticks
-          ci.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18400)
-          ci.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(18400)
-          ci.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(18400)
+          ci.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetReportFile)
+          ci.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetReportFile)
+          ci.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetReportFile)
           Dim conn As New DAL.Framework.Connection
           Dim dataAdapter As New SqlClient.SqlDataAdapter
           Dim dataTable As New DataTable

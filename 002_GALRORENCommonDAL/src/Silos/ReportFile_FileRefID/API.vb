@@ -69,7 +69,7 @@ Namespace Silos.ReportFile_FileRefID
 						comm = New SqlCommand With {
 							.Connection = conn.Conn,
 							.CommandType = CommandType.StoredProcedure,
-							.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18404),
+							.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveReportFile_FileRefID),
 							.CommandText = result.ProcName
 						}
 						comm.Parameters.AddRange(sqlParams.ToArray)

@@ -68,7 +68,7 @@ Namespace Silos.ReportFile_IsActive
 						comm = New SqlCommand With {
 							.Connection = conn.Conn,
 							.CommandType = CommandType.StoredProcedure,
-							.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18405),
+							.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveReportFile_IsActive),
 							.CommandText = result.ProcName
 						}
 						comm.Parameters.AddRange(sqlParams.ToArray)

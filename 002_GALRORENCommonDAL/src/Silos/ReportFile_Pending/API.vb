@@ -54,9 +54,9 @@ Namespace Silos.ReportFile_Pending
 					' The ticks give the new entry its ID, which is the value CacheExists looks
 					' up.
 					result.CacheItemID = DateTime.Now.Ticks
-					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18418)
-					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18418)
-					result.MaxRows = APSV.DataLayer.GetMaxRows(18418)
+					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetReportFile_Pending)
+					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetReportFile_Pending)
+					result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetReportFile_Pending)
 
 					Using conn As New Connection
 						Dim comm As SqlCommand

@@ -59,7 +59,7 @@ Namespace Silos.ReportFile_Refresh
 						End If
 						comm.Connection = conn.Conn
 						comm.CommandType = CommandType.StoredProcedure
-						comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18402)
+						comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessReportFile_Refresh)
 						comm.CommandText = result.ProcName
 						comm.Parameters.AddRange(sqlParams.ToArray)
 

@@ -99,9 +99,9 @@ Public Class API
         item.CacheItemID = Date.Now.Ticks
         ' The same key supplies the timeout, expiry and row limit, so all three settings must stay
         ' in step.
-        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18407)
-        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18407)
-        item.MaxRows = APSV.DataLayer.GetMaxRows(18407)
+        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetReportType)
+        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetReportType)
+        item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetReportType)
 
         'connection
         Dim conn As GALROREN.Common.DAL.Framework.Connection = New GALROREN.Common.DAL.Framework.Connection

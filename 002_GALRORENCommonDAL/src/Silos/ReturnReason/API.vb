@@ -91,9 +91,9 @@ Public Class API
         item.CacheItemID = Date.Now.Ticks
         ' The same key supplies the timeout, expiry and row limit, so all three settings must stay
         ' in step.
-        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21866)
-        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21866)
-        item.MaxRows = APSV.DataLayer.GetMaxRows(21866)
+        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetReturnReason)
+        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetReturnReason)
+        item.MaxRows = APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetReturnReason)
 
         'connection
         Dim conn As GALROREN.Common.DAL.Framework.Connection = New GALROREN.Common.DAL.Framework.Connection
@@ -214,7 +214,7 @@ Public Class API
 
         cmd = New SQLCommand With {.Connection = conn.Conn,
                                    .CommandType = CommandType.StoredProcedure,
-                                   .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21867),
+                                   .CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_SaveReturnReason),
                                    .CommandText = ret.ProcName}
 
         cmd.Parameters.AddRange(parameters.ToArray)
@@ -290,7 +290,7 @@ Public Class API
 
         cmd = New SQLCommand With {.Connection = conn.Conn,
                                    .CommandType = CommandType.StoredProcedure,
-                                   .CommandTimeout = APSV.DataLayer.GetQueryTimeout(21865),
+                                   .CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_DeleteReturnReason),
                                    .CommandText = ret.ProcName}
 
         cmd.Parameters.AddRange(parameters.ToArray)

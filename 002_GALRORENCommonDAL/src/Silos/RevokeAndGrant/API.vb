@@ -52,7 +52,7 @@ Namespace Silos.RevokeAndGrant
                         'Prepare command
                         Cmd.Connection = Conn.Conn
                         Cmd.CommandType = CommandType.StoredProcedure
-                        Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16072)
+                        Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessRevokeAndGrant)
                         Cmd.CommandText = lrReturn.ProcName
                         Cmd.Parameters.AddRange(lsSQLParameters.ToArray)
 

@@ -80,9 +80,9 @@ Namespace Silos.RowSecurity
                 If newItem.MasterData Is Nothing Then
 
                     newItem.CacheItemID = Date.Now.Ticks
-                    newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21287)
-                    newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21287)
-                    newItem.MaxRows = APSV.DataLayer.GetMaxRows(21287)
+                    newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetRowSecurity)
+                    newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetRowSecurity)
+                    newItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetRowSecurity)
 
                     Dim conn As New Framework.Connection
                     Dim da As New Microsoft.Data.SqlClient.SqlDataAdapter

@@ -61,9 +61,9 @@ Namespace Silos.SIMIMEI_RecoveryList
         If result.MasterData Is Nothing Then
           ' Current ticks serve as the id that CacheExists looks up.
           result.CacheItemID = DateTime.Now.Ticks
-          result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22262)
-          result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22262)
-          result.MaxRows = APSV.DataLayer.GetMaxRows(22262)
+          result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSIMIMEI_RecoveryList)
+          result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSIMIMEI_RecoveryList)
+          result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSIMIMEI_RecoveryList)
 
           Dim conn As New Connection
           Dim cmd As SqlCommand

@@ -77,7 +77,7 @@ Public Class API
 
         proc.Connection = conn.Conn
         proc.CommandType = CommandType.StoredProcedure
-        proc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16074)
+        proc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessSQLRoleMember_AddAll)
         proc.CommandText = result.ProcName
 
         proc.Parameters.AddRange(parms.ToArray)

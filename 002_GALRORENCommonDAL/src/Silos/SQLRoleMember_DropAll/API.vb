@@ -52,7 +52,7 @@ Public Class API
         proc.Connection = conn.Conn
         proc.CommandType = CommandType.StoredProcedure
         ' The timeout lookup key here differs from the one used by AddAll.
-        proc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16075)
+        proc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_ProcessSQLRoleMember_DropAll)
         proc.CommandText = result.ProcName
 
         proc.Parameters.AddRange(parms.ToArray)

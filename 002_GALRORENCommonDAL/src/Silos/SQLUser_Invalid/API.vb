@@ -50,9 +50,9 @@ Public Class API
         'proceed to load the cache
         cache.CacheItemID = Date.Now.Ticks
         ' One key feeds the timeout, the expiry and the row limit, so change them together.
-        cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21023)
-        cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21023)
-        cache.MaxRows = APSV.DataLayer.GetMaxRows(21023)
+        cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetSQLUser_Invalid)
+        cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetSQLUser_Invalid)
+        cache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetSQLUser_Invalid)
 
         'connect to the database, execute the proc and fill the DataTable
         Dim conn As New Connection

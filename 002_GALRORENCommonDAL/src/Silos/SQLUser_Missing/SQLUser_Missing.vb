@@ -65,9 +65,9 @@ Public Class API
         ' Ticks are 100 ns each, so an item loaded one second later gets an ID 10,000,000 higher.
         result.CacheItemID = DateTime.Now.Ticks
 
-        result.QueryTimeout() = APSV.DataLayer.GetQueryTimeout(21024)
-        result.CacheExpiryMins() = APSV.DataLayer.GetCacheExpiryMins(21024)
-        result.MaxRows() = APSV.DataLayer.GetMaxRows(21024)
+        result.QueryTimeout() = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetSQLUser_Missing)
+        result.CacheExpiryMins() = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetSQLUser_Missing)
+        result.MaxRows() = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetSQLUser_Missing)
 
         Dim DBConnHelper As New Connection
         Dim Command As SqlClient.SqlCommand

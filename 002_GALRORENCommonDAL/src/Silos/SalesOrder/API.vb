@@ -91,9 +91,9 @@ Public Class API
 			If item.MasterData Is Nothing Then
 
 				item.CacheItemID = Date.Now.Ticks
-				item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16164)
-				item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16164)
-				item.MaxRows = APSV.DataLayer.GetMaxRows(16164)
+				item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrder)
+				item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrder)
+				item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrder)
 
 				Dim conn As New Framework.Connection
 				Dim cmd As SqlCommand
@@ -223,7 +223,7 @@ Public Class API
 				cmd = New SqlCommand With {
 				 .Connection = conn.Conn,
 				 .CommandType = CommandType.StoredProcedure,
-				  .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16186),
+				  .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveSalesOrder),
 				  .CommandText = pr.ProcName
 				}
 				cmd.Parameters.AddRange(SqlParameters.ToArray)

@@ -65,7 +65,7 @@ Namespace Silos.SalesOrderAssetType
           Command.CommandType = CommandType.StoredProcedure
           ' The timeout is read with 20160, the same argument given to DBWebCacheExpiry.Save after
           ' a successful run.
-          Command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20160)
+          Command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderAssetType)
           Command.CommandText = ProcResult.ProcName
           Command.Parameters.AddRange(parameters.ToArray)
 

@@ -107,9 +107,9 @@ Namespace Silos.SalesOrderAssetType_List
           ' being held only once.
           Obj.CacheItemID = Date.Now.Ticks
           ' The timeout, cache expiry and row cap for this query are all read with 20158.
-          Obj.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20158)
-          Obj.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20158)
-          Obj.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20158)
+          Obj.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderAssetType_List)
+          Obj.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderAssetType_List)
+          Obj.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderAssetType_List)
 
           Dim conn As New Framework.Connection
           Dim command As SqlClient.SqlCommand

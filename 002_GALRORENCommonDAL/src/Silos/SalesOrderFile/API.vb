@@ -102,9 +102,9 @@ Public Class API
                 ' CacheItemID above is the current tick count, which CacheExists looks up.
                 ' Timeout, expiry and row cap are read per proc on every miss, so changed settings
                 ' apply to the next load.
-                MyCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19339)
-                MyCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19339)
-                MyCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19339)
+                MyCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderFile)
+                MyCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderFile)
+                MyCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderFile)
 
                 'Get database connection & command ready
                 Dim Data As New GALROREN.Common.DAL.Framework.Connection
@@ -266,7 +266,7 @@ Public Class API
                 Cmd = New SqlClient.SqlCommand() With {
                     .Connection = Data.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(19341),
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveSalesOrderFile),
                     .CommandText = MyProcResult.ProcName
                 }
 
@@ -374,7 +374,7 @@ Public Class API
                 Cmd = New SqlClient.SqlCommand() With {
                                     .Connection = Data.Conn,
                                     .CommandType = CommandType.StoredProcedure,
-                                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(19337),
+                                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteSalesOrderFile),
                                     .CommandText = MyProcResult.ProcName
                                 }
 

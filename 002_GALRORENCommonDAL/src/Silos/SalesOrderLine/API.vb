@@ -98,9 +98,9 @@ Public Class API
                 ' that id.
                 item.CacheItemID = Date.Now.Ticks
                 ' Timeout, cache expiry and row cap are all read with the same key.
-                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16191)
-                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16191)
-                item.MaxRows = APSV.DataLayer.GetMaxRows(16191)
+                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetSalesOrderLine)
+                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetSalesOrderLine)
+                item.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetSalesOrderLine)
 
                 Dim sqlConn As New GALROREN.Common.DAL.Framework.Connection
                 Dim cmd As Microsoft.Data.SqlClient.SqlCommand
@@ -213,7 +213,7 @@ Public Class API
                 cmd = New Microsoft.Data.SqlClient.SqlCommand() With {
                     .Connection = sqlConn.Conn,
                     .CommandType = System.Data.CommandType.StoredProcedure,
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(19523),
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveSalesOrderLine),
                     .CommandText = item.ProcName
                     }
 
@@ -265,7 +265,7 @@ Public Class API
             Dim StartProcessingTimestamp As Long = Date.Now.Ticks
             Try
                 If Not sqlConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(sqlConn.ConnectionError)
-                Dim cmd As New Microsoft.Data.SqlClient.SqlCommand() With {.Connection = sqlConn.Conn, .CommandType = System.Data.CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16190), .CommandText = t.ProcName}
+                Dim cmd As New Microsoft.Data.SqlClient.SqlCommand() With {.Connection = sqlConn.Conn, .CommandType = System.Data.CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteSalesOrderLine), .CommandText = t.ProcName}
                 cmd.Parameters.AddRange(params.ToArray)
                 cmd.ExecuteNonQuery()
                 ' Only non-web callers record a web cache expiry under this key.

@@ -115,9 +115,9 @@ Public Class API
 
                 'No - Load into cache new instance
                 MyCacheItem.CacheItemID = DateTime.Now.Ticks
-                MyCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19830)
-                MyCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19830)
-                MyCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19830)
+                MyCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLineFile)
+                MyCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLineFile)
+                MyCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLineFile)
 
                 'Get database connection & command ready
                 Dim Data As New GALROREN.Common.DAL.Framework.Connection

@@ -58,7 +58,7 @@ Namespace Silos.SalesOrderLineFile_Import
 
           cmd.Connection = conn.Conn
           cmd.CommandType = CommandType.StoredProcedure
-          cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(19821)
+          cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLineFile_Import)
 
           cmd.CommandText = procResult.ProcName
           cmd.Parameters.AddRange(sqlParameters.ToArray())

@@ -62,7 +62,7 @@ Public Class API
                 End If
                 oCommand.Connection = oConnection.Conn
                 oCommand.CommandType = CommandType.StoredProcedure
-                oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16464)
+                oCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLineImport_Delete)
                 oCommand.CommandText = result.ProcName
                 oCommand.Parameters.AddRange(oParameters.ToArray)
                 AddHandler oCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

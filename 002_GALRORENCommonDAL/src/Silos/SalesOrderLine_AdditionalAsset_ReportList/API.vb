@@ -80,9 +80,9 @@ Public Class API
                 currentItem.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row limit are all read with the same key 17702 on every
                 ' fetch.
-                currentItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(17702)
-                currentItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(17702)
-                currentItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(17702)
+                currentItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AdditionalAsset_ReportList)
+                currentItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AdditionalAsset_ReportList)
+                currentItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AdditionalAsset_ReportList)
 
                 ' Instantiate a new connection
                 Dim dbConn As Framework.Connection = New Framework.Connection

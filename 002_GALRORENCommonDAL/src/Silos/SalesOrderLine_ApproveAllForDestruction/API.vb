@@ -89,7 +89,7 @@ Public Class API
                 ' Setup the command
                 dbCommand.Connection = dbConn.Conn
                 dbCommand.CommandType = CommandType.StoredProcedure
-                dbCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19601)
+                dbCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_ApproveAllForDestruction)
                 dbCommand.CommandText = result.ProcName
                 dbCommand.Parameters.AddRange(sqlParameters.ToArray)
 

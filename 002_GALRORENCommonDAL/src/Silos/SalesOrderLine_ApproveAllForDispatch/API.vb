@@ -121,7 +121,7 @@ Public Class API
                 'Establish sproc
                 cmd.Connection = db.Conn
                 cmd.CommandType = CommandType.StoredProcedure
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17981)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_ApproveAllForDispatch)
                 cmd.CommandText = result.ProcName
 
                 'Add params

@@ -63,7 +63,7 @@ Namespace Silos.SalesOrderLine_ApproveDispatch
           sqlCommand.Connection = sqlConnection.Conn
           sqlCommand.CommandType = CommandType.StoredProcedure
           ' Uses the same key that is passed to the cache-expiry save below.
-          sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16393)
+          sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_ApproveDispatch)
           sqlCommand.CommandText = result.ProcName
           sqlCommand.Parameters.AddRange(params.ToArray)
           AddHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -189,9 +189,9 @@ Public Class API
       If CI.MasterData Is Nothing Then
         ' The ID comes from the clock, so calls within the same tick get the same ID.
         CI.CacheItemID = Date.Now.Ticks
-        CI.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20346)
-        CI.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20346)
-        CI.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20346)
+        CI.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AssetMatchTypeID)
+        CI.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AssetMatchTypeID)
+        CI.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AssetMatchTypeID)
 
         Dim DB As New Framework.Connection
         Dim comm As SqlClient.SqlCommand

@@ -59,7 +59,7 @@ Public Class API
         comm.Connection = DB.Conn
         comm.CommandType = CommandType.StoredProcedure
         ' An override of 0 is passed straight through. In SqlClient that means no time limit.
-        comm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Common.Helpers.APSV.DataLayer.GetQueryTimeout(19951))
+        comm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.Value, Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_AssetReportStatusID))
         comm.CommandText = PR.ProcName
         comm.Parameters.AddRange(params.ToArray)
 

@@ -74,7 +74,7 @@ Namespace Silos.SalesOrderLine_AssetSerialNo
 
                     SQLCom.Connection = Connection.Conn
                     SQLCom.CommandType = CommandType.StoredProcedure
-                    SQLCom.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21941)
+                    SQLCom.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_AssetSerialNo)
                     SQLCom.CommandText = MasterData.ProcName
 
                     SQLCom.Parameters.AddRange(SQLParameters.ToArray)

@@ -72,9 +72,9 @@ Namespace Silos.SalesOrderLine_AssetSerialNoList
 
                     'CacheExpiryMins
                     CacheItem.CacheItemID = Date.Now.Ticks
-                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19585)
-                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19585)
-                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19585)
+                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AssetSerialNoList)
+                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AssetSerialNoList)
+                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AssetSerialNoList)
 
                     'Connection and Command
                     Dim Connection As New Framework.Connection

@@ -65,9 +65,9 @@ Namespace Silos.SalesOrderLine_AssetServiceItem
                     result.CacheItemID = Date.Now.Ticks
                     ' The same setting key feeds the timeout, expiry and row cap, so keep the
                     ' three calls in step.
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18652)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18652)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(18652)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AssetServiceItem)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AssetServiceItem)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AssetServiceItem)
                     Dim conn As New Framework.Connection
                     Dim comm As SqlClient.SqlCommand
                     Dim adaptor As New SqlClient.SqlDataAdapter

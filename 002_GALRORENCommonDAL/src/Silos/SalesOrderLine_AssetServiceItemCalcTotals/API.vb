@@ -47,7 +47,7 @@ Namespace Silos.SalesOrderLine_AssetServiceItemCalcTotals
                     sqlComm.Connection = conn.Conn
                     sqlComm.CommandType = CommandType.StoredProcedure
                     ' An override of 0 means SqlCommand waits without a time limit.
-                    sqlComm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), APSV.DataLayer.GetQueryTimeout(21940))
+                    sqlComm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_AssetServiceItemCalcTotals))
                     sqlComm.CommandText = procResult.ProcName
                     sqlComm.Parameters.AddRange(procParams.ToArray)
                     AddHandler sqlComm.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -71,9 +71,9 @@ Namespace Silos.SalesOrderLine_AuditTrail
                     result.CacheItemID = Date.Now.Ticks
                     ' The same setting key feeds the timeout, expiry and row cap, so keep the
                     ' three calls in step.
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16446)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16446)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(16446)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AuditTrail)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AuditTrail)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_AuditTrail)
                     Dim conn As New Framework.Connection
                     Dim comm As SqlClient.SqlCommand
                     Dim adaptor As New SqlClient.SqlDataAdapter

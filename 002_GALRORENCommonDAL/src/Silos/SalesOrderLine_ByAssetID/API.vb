@@ -97,11 +97,11 @@ Namespace Silos.SalesOrderLine_ByAssetID
                     useItem.CacheItemID = DateTime.Now.Ticks
 
                     'Set Timeout.
-                    useItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16444)
-                    useItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16444)
+                    useItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ByAssetID)
+                    useItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ByAssetID)
                     ' When MaxRows is Nothing the row-count comparison is never True, so nothing
                     ' is truncated.
-                    useItem.MaxRows = APSV.DataLayer.GetMaxRows(16444)
+                    useItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ByAssetID)
 
                     'Connection to the database
                     Dim con As New DAL.Framework.Connection

@@ -106,11 +106,11 @@ Namespace Silos.SalesOrderLine_ByDispatchLoadID
                     useItem.CacheItemID = DateTime.Now.Ticks
 
                     'Set Timeout.
-                    useItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20741)
-                    useItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20741)
+                    useItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ByDispatchLoadID)
+                    useItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ByDispatchLoadID)
                     ' When MaxRows is Nothing the comparison below is never True, so nothing is
                     ' truncated.
-                    useItem.MaxRows = APSV.DataLayer.GetMaxRows(20741)
+                    useItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ByDispatchLoadID)
 
                     'Connection to the database
                     Dim con As New DAL.Framework.Connection

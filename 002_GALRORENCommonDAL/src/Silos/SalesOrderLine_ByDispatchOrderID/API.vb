@@ -70,9 +70,9 @@ Public Class API
                 'cache item not found, fetch new, update before appending
                 i.CacheItemID = DateTime.Now.Ticks
                 ' Timeout, expiry and row cap are all read with the same key.
-                i.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16412)
-                i.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16412)
-                i.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(16412)
+                i.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ByDispatchOrderID)
+                i.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ByDispatchOrderID)
+                i.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ByDispatchOrderID)
 
                 Dim cn As New Framework.Connection
                 Dim sqlCmd As Microsoft.Data.SqlClient.SqlCommand

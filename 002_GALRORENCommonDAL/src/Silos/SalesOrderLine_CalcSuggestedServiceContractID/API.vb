@@ -81,7 +81,7 @@ Optional ByVal OverrideQueryTimeout As Integer? = Nothing
           cm.CommandType = CommandType.StoredProcedure
           ' CommandTimeout is in seconds. Nothing falls back to the configured timeout for key
           ' 20272, the same key used for the cache-expiry save below.
-          cm.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(20272), CType(OverrideQueryTimeout, Integer))
+          cm.CommandTimeout = If(OverrideQueryTimeout Is Nothing, APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_CalcSuggestedServiceContractID), CType(OverrideQueryTimeout, Integer))
           cm.CommandText = ProcResult.ProcName
           cm.Parameters.AddRange(Parameters.ToArray())
           AddHandler cm.Connection.InfoMessage, AddressOf Proc_InfoMessage

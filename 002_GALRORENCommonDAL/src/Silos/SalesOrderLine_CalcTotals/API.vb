@@ -55,7 +55,7 @@ Public Class API
                 cmd.CommandType = CommandType.StoredProcedure
                 ' An explicit override wins even when it is 0, which SqlClient treats as no
                 ' timeout.
-                cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16336))
+                cmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_CalcTotals))
                 cmd.CommandText = procResult.ProcName
                 cmd.Parameters.AddRange(params.ToArray())
                 AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

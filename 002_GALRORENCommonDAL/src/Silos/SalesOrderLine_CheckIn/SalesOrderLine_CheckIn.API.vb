@@ -120,7 +120,7 @@ Public Class API
 
                 comm.Connection = conn.Conn
                 comm.CommandType = CommandType.StoredProcedure
-                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16337)
+                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_CheckIn)
                 comm.CommandText = result.ProcName
                 comm.Parameters.AddRange(params.ToArray)
                 AddHandler comm.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -104,9 +104,9 @@ Public Class API
                 'get the query timeout, default cache expiry minutes and default max rows
                 newCI.CacheItemID = Date.Now.Ticks
                 ' Timeout, expiry and row cap are read with the same setting id.
-                newCI.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(19561)
-                newCI.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19561)
-                newCI.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(19561)
+                newCI.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckInChangeList)
+                newCI.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckInChangeList)
+                newCI.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckInChangeList)
 
                 Dim Conn As New DAL.Framework.Connection
                 Dim cmd As SqlClient.SqlCommand

@@ -100,9 +100,9 @@ Namespace Silos.SalesOrderLine_CheckInEditor
           cache.CacheItemID = DateTime.Now.Ticks
           ' The same key, 19249, selects the timeout, the expiry and the row limit. Change all
           ' three together.
-          cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19249)
-          cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19249)
-          cache.MaxRows = APSV.DataLayer.GetMaxRows(19249)
+          cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckInEditor)
+          cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckInEditor)
+          cache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckInEditor)
 
           Dim dbConnection As New Connection
           Dim sqlAdapter As New SqlDataAdapter

@@ -71,7 +71,7 @@ Namespace Silos.SalesOrderLine_CheckInPhoto
           'Setup Stored Proc and Parameters
           sqlCommand.Connection = dbConnection.Conn
           sqlCommand.CommandType = CommandType.StoredProcedure
-          sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19123)
+          sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_CheckInPhoto)
           sqlCommand.CommandText = result.ProcName
           sqlCommand.Parameters.AddRange(parameters.ToArray)
 

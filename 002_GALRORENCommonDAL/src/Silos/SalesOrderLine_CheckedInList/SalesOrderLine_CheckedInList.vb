@@ -84,9 +84,9 @@ Namespace Silos.SalesOrderLine_CheckedInList
                     ' The creation time in ticks serves as the id. CacheExists needs it to be
                     ' unique within the list.
                     cacheItem.CacheItemID = DateTime.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16335)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16335)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16335)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckedInList)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckedInList)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckedInList)
 
                     Dim DALConn As New Framework.Connection
                     Dim da As New SqlDataAdapter

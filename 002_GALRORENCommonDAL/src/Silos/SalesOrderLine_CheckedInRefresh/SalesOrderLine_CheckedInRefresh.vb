@@ -68,7 +68,7 @@ Namespace Silos.SalesOrderLine_CheckedInRefresh
 
                     sqlCmd.Connection = DALConn.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
-                    sqlCmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(19277))
+                    sqlCmd.CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_CheckedInRefresh))
                     sqlCmd.CommandText = result.ProcName
                     sqlCmd.Parameters.AddRange(parameters.ToArray)
 

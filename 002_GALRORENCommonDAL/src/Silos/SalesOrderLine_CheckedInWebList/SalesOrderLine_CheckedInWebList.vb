@@ -96,9 +96,9 @@ Namespace Silos.SalesOrderLine_CheckedInWebList
                 If cacheItem.MasterData Is Nothing Then
 
                     cacheItem.CacheItemID = DateTime.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22526)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22526)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22526)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckedInWebList)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckedInWebList)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_CheckedInWebList)
 
                     Dim DALConn As New Framework.Connection
                     Dim da As New SqlDataAdapter

@@ -57,7 +57,7 @@ Public Class API
 
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22109)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_ClearConveyor)
                 cmd.CommandText = pr.ProcName
                 cmd.Parameters.AddRange(parameters.ToArray())
 

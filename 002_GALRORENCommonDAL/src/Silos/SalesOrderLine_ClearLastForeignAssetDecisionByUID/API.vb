@@ -53,7 +53,7 @@ Namespace Silos.SalesOrderLine_ClearLastForeignAssetDecisionByUID
 
                     processCommand.Connection = processConnection.Conn
                     processCommand.CommandType = CommandType.StoredProcedure
-                    processCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20399)
+                    processCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_ClearLastForeignAssetDecisionByUID)
                     processCommand.CommandText = result.ProcName
                     processCommand.Parameters.AddRange(parameters.ToArray)
 

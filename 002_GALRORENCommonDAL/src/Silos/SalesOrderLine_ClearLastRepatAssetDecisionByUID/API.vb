@@ -58,7 +58,7 @@ Public Class API
                 If dbConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(dbConn.ConnectionError)
                 myCmd.Connection = dbConn.Conn
                 myCmd.CommandType = CommandType.StoredProcedure
-                myCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20400)
+                myCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_ClearLastRepatAssetDecisionByUID)
                 myCmd.CommandText = pr.ProcName
                 myCmd.Parameters.AddRange(args.ToArray)
                 AddHandler myCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -81,7 +81,7 @@ Public Class API
 
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20337)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_Commit)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(params.ToArray())
 

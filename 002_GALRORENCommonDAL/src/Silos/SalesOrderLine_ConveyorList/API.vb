@@ -94,9 +94,9 @@ Namespace Silos.SalesOrderLine_ConveyorList
         'Check if need to query the DB
         If qResult.MasterData Is Nothing Then
           qResult.CacheItemID = Date.Now.Ticks
-          qResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19850)
-          qResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19850)
-          qResult.MaxRows = APSV.DataLayer.GetMaxRows(19850)
+          qResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ConveyorList)
+          qResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ConveyorList)
+          qResult.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ConveyorList)
 
           Dim db As New Framework.Connection
           Dim proc As SqlClient.SqlCommand

@@ -81,7 +81,7 @@ Namespace Silos.SalesOrderLine_DeleteIncorrectCheckIn
           With proc
             .Connection = db.Conn
             .CommandType = CommandType.StoredProcedure
-            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20922)
+            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_DeleteIncorrectCheckIn)
             .CommandText = result.ProcName
             .Parameters.AddRange(qParams.ToArray)
           End With

@@ -92,7 +92,7 @@ Namespace Silos.SalesOrderLine_Destroy
 					command.Connection = dbConnection.Conn
 					command.CommandType = CommandType.StoredProcedure
 					' The same key, 16425, is used below for the web cache expiry.
-					command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16425)
+					command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_Destroy)
 					command.CommandText = ProcResult.ProcName
 					command.Parameters.AddRange(parameters.ToArray)
 

@@ -71,7 +71,7 @@ Public Class API
 
 				cmd.Connection = _conn.Conn
 				cmd.CommandType = CommandType.StoredProcedure
-				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19605)
+				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_DestroyAll)
 				cmd.CommandText = rtn.ProcName
 				cmd.Parameters.AddRange(parameters.ToArray)
 

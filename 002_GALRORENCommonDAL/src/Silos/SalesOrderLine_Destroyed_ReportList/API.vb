@@ -64,9 +64,9 @@ Namespace Silos.SalesOrderLine_Destroyed_ReportList
 
 					' The tick count becomes the id that CacheExists looks up.
 					returnCacheItem.CacheItemID = DateTime.Now.Ticks
-					returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17703)
-					returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17703)
-					returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(17703)
+					returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Destroyed_ReportList)
+					returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Destroyed_ReportList)
+					returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Destroyed_ReportList)
 
 					Dim conn As New Framework.Connection
 					Dim cmd As SqlCommand

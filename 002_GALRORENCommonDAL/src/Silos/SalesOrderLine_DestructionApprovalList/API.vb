@@ -102,9 +102,9 @@ Public Class API
 			If thisItem.MasterData Is Nothing Then
 				thisItem.CacheItemID = Date.Now.Ticks
 				' The same key supplies timeout, expiry and row cap.
-				thisItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16419)
-				thisItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16419)
-				thisItem.MaxRows = APSV.DataLayer.GetMaxRows(16419)
+				thisItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DestructionApprovalList)
+				thisItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DestructionApprovalList)
+				thisItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DestructionApprovalList)
 				Dim cn As New Framework.Connection
 				Dim cmd As SqlClient.SqlCommand
 				Dim da As New SqlClient.SqlDataAdapter

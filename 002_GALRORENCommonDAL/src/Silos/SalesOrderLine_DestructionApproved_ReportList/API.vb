@@ -80,9 +80,9 @@ Namespace Silos.SalesOrderLine_DestructionApproved_ReportList
           ' Two loads at the same clock reading get the same ID.
           newCacheItem.CacheItemID = DateTime.Now.Ticks
           ' The same key selects the timeout, the expiry and the row limit for this procedure.
-          newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17704)
-          newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17704)
-          newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(17704)
+          newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DestructionApproved_ReportList)
+          newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DestructionApproved_ReportList)
+          newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DestructionApproved_ReportList)
 
           Dim sqlConn As New Framework.Connection
           Dim sqlCmd As SqlCommand

@@ -75,9 +75,9 @@ Namespace Silos.SalesOrderLine_DestructionList
         If newCacheItem.MasterData Is Nothing Then
           newCacheItem.CacheItemID = DateTime.Now.Ticks
           ' The same key selects the timeout, the expiry and the row limit for this procedure.
-          newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16423)
-          newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16423)
-          newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16423)
+          newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DestructionList)
+          newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DestructionList)
+          newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DestructionList)
 
           Dim sqlConn As New Framework.Connection
           Dim sqlCmd As SqlCommand

@@ -184,9 +184,9 @@ Namespace Silos.SalesOrderLine_DispatchApprovalList
                     ' Settings are read only on a cache miss. A reused item keeps the timeout,
                     ' expiry and row limit from when it was loaded.
                     hit.CacheItemID = Date.Now.Ticks
-                    hit.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16420)
-                    hit.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16420)
-                    hit.MaxRows = APSV.DataLayer.GetMaxRows(16420)
+                    hit.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DispatchApprovalList)
+                    hit.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DispatchApprovalList)
+                    hit.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DispatchApprovalList)
 
                     Dim conn As New Connection
                     Dim sqlCmd As SqlCommand

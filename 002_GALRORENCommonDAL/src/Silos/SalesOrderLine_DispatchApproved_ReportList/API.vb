@@ -65,9 +65,9 @@ Public Class API
                 ' This is the tick count at load time, in 100-nanosecond units, and it is the key
                 ' that CacheExists looks up.
                 _CacheItem.CacheItemID = Date.Now.Ticks
-                _CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17705)
-                _CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17705)
-                _CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(17705)
+                _CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DispatchApproved_ReportList)
+                _CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DispatchApproved_ReportList)
+                _CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_DispatchApproved_ReportList)
 
                 Using conn As New Connection
                     Using SQLAdapter As New SqlDataAdapter

@@ -120,7 +120,7 @@ Namespace Silos.SalesOrderLine_DispatchLayerStockLocationID
 
                         cmd.Connection = connection.Conn
                         cmd.CommandType = CommandType.StoredProcedure
-                        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20642)
+                        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_DispatchLayerStockLocationID)
                         cmd.CommandText = proc.ProcName
                         cmd.Parameters.AddRange(parameters.ToArray())
 

@@ -81,7 +81,7 @@ Namespace Silos.SalesOrderLine_DispatchPalletStockLocationID
 					End If
 					oCmd.Connection = oConn.Conn
 					oCmd.CommandType = CommandType.StoredProcedure
-					oCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20668)
+					oCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_DispatchPalletStockLocationID)
 					oCmd.CommandText = objRes.ProcName
 					oCmd.Parameters.AddRange(objParameters.ToArray())
 					AddHandler oCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -143,11 +143,11 @@ Public Class API
                 'and cache expiry in minutes...
                 item.CacheItemID = Date.Now.Ticks
                 '------------------------------------------------------------------------------------------------------------
-                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17707)
-                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17707)
+                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ExpectedAsset_ReportList)
+                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ExpectedAsset_ReportList)
                 ' MaxRows is nullable. If it has no value, the comparison below gives Nothing,
                 ' which If treats as False, so no truncation happens.
-                item.MaxRows = APSV.DataLayer.GetMaxRows(17707)
+                item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ExpectedAsset_ReportList)
 
                 Dim db As New Connection
                 Dim cmd As SqlCommand

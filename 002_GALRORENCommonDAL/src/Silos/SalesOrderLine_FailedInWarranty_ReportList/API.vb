@@ -137,11 +137,11 @@ Public Class API
                 'and cache expiry in minutes...
                 item.CacheItemID = Date.Now.Ticks
                 '------------------------------------------------------------------------------------------------------------
-                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17708)
-                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17708)
+                item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_FailedInWarranty_ReportList)
+                item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_FailedInWarranty_ReportList)
                 ' MaxRows is nullable. If it has no value, the comparison below gives Nothing,
                 ' which If treats as False, so no truncation happens.
-                item.MaxRows = APSV.DataLayer.GetMaxRows(17708)
+                item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_FailedInWarranty_ReportList)
 
                 Dim db As New Connection
                 Dim cmd As SqlCommand

@@ -101,9 +101,9 @@ Public Class API
                 ' Cached items always have MasterData, since it is set before Add. Ticks are 100
                 ' ns, so loads in one tick share an ID.
                 ci.CacheItemID = Date.Now.Ticks
-                ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17710)
-                ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17710)
-                ci.MaxRows = APSV.DataLayer.GetMaxRows(17710)
+                ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_FailedUnknownWarranty_ReportList)
+                ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_FailedUnknownWarranty_ReportList)
+                ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_FailedUnknownWarranty_ReportList)
 
                 Dim cnn As New Framework.Connection
                 Dim cmd As SqlCommand

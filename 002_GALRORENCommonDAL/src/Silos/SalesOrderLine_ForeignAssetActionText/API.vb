@@ -73,9 +73,9 @@ Public Class API
                 ' No exact matches were found within the cache.  Retrieve data from the database and insert it into the cache.
                 item.CacheItemID = DateTime.Now.Ticks
                 ' Timeout, expiry and row cap are read under the same key for this procedure.
-                item.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20327)
-                item.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20327)
-                item.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20327)
+                item.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetActionText)
+                item.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetActionText)
+                item.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetActionText)
                 Dim conn = New Framework.Connection()
                 Dim dbCommand As SqlCommand
                 Dim da = New SqlDataAdapter()

@@ -89,9 +89,9 @@ Public Class API
                 item.CacheItemID = DateTime.Now.Ticks
                 ' The fetch uses this request's own filters, so the new entry is never broader
                 ' than the request.
-                item.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20315)
-                item.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20315)
-                item.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20315)
+                item.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetConfirmedList)
+                item.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetConfirmedList)
+                item.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetConfirmedList)
                 Dim conn = New Framework.Connection()
                 Dim dbCommand As SqlCommand
                 Dim da = New SqlDataAdapter()

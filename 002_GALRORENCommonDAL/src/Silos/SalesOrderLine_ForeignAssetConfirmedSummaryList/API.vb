@@ -81,9 +81,9 @@ Namespace Silos.SalesOrderLine_ForeignAssetConfirmedSummaryList
 					' construct new cache item...
 					ci.CacheItemID = DateTime.Now.Ticks
 					' The same key, 20314, selects the timeout, the expiry and the row cap.
-					ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20314)
-					ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20314)
-					ci.MaxRows = APSV.DataLayer.GetMaxRows(20314)
+					ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetConfirmedSummaryList)
+					ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetConfirmedSummaryList)
+					ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetConfirmedSummaryList)
 
 					Dim conn As New Framework.Connection
 					Dim comm As SqlCommand

@@ -70,7 +70,7 @@ Namespace Silos.SalesOrderLine_ForeignAssetConsignmentClientEmailSent
           ' Stored Proc Cmd
           Cmd.Connection = Conn.Conn
           Cmd.CommandType = CommandType.StoredProcedure
-          Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20300)
+          Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_ForeignAssetConsignmentClientEmailSent)
           Cmd.CommandText = pr.ProcName
           Cmd.Parameters.AddRange(listParams.ToArray)
 

@@ -80,7 +80,7 @@ Public Class API
 				_command.CommandType = CommandType.StoredProcedure
 				' Uses the same id as DBWebCacheExpiry.Save below, so keep the two in step if
 				' either changes.
-				_command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20407)
+				_command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_ForeignAssetDecision)
 				_command.CommandText = _result.ProcName
 
 				_command.Parameters.AddRange(SParams.ToArray)

@@ -114,11 +114,11 @@ Namespace Silos.SalesOrderLine_ForeignAssetDecisionInProgressList
                     CacheItem.CacheItemID = DateTime.Now.Ticks
                     '--------------------------------------------------------------------------
                     'MONITOR SQL CONNECTIONS
-                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20426)
+                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetDecisionInProgressList)
                     '--------------------------------------------------------------------------
-                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20426)
+                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetDecisionInProgressList)
                     ' Get the default max rows for the cache
-                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20426)
+                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetDecisionInProgressList)
                     ConnectionClass = New Connection
                     Dim myCMd As Microsoft.Data.SqlClient.SqlCommand
                     Dim myDA As New Microsoft.Data.SqlClient.SqlDataAdapter

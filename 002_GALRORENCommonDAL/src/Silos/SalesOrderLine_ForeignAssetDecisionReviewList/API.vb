@@ -117,9 +117,9 @@ Public Class API
 				If obj.MasterData Is Nothing Then
 					' STANDARD CACHE FIELDS - Do Not Change
 					.CacheItemID = Date.Now.Ticks
-					.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20428)
-					.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20428)
-					.MaxRows = APSV.DataLayer.GetMaxRows(20428)
+					.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetDecisionReviewList)
+					.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetDecisionReviewList)
+					.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetDecisionReviewList)
 
 					Dim conn As New Connection
 					Dim cmd As SqlClient.SqlCommand

@@ -93,9 +93,9 @@ Namespace Silos.SalesOrderLine_ForeignAssetDispatchDestructionList
 
           ' Clock ticks serve as the cache ID, so two loads in the same tick can share an ID.
           cacheItem.CacheItemID = (DateTime.Now.Ticks)
-          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20349)
-          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20349)
-          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20349)
+          cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetDispatchDestructionList)
+          cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetDispatchDestructionList)
+          cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetDispatchDestructionList)
 
           Using connection As New GALROREN.Common.DAL.Framework.Connection, da As New SqlDataAdapter
 

@@ -77,7 +77,7 @@ Namespace Silos.SalesOrderLine_ForeignAssetOriginatorClientEmailSent
 
             cmd.Connection = connection.Conn
             cmd.CommandType = CommandType.StoredProcedure
-            cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20301)
+            cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_ForeignAssetOriginatorClientEmailSent)
             cmd.CommandText = result.ProcName
             cmd.Parameters.AddRange(paranetersection.ToArray)
 

@@ -62,9 +62,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20288)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20288)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(20288)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetPendingList)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetPendingList)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetPendingList)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

@@ -77,9 +77,9 @@ Public Class API
       ' MasterData is still Nothing only when nothing matched, so item is the new one built above.
       If item.MasterData Is Nothing Then
         item.CacheItemID = Date.Now.Ticks
-        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20312)
-        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20312)
-        item.MaxRows = APSV.DataLayer.GetMaxRows(20312)
+        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetPendingSummaryList)
+        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetPendingSummaryList)
+        item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ForeignAssetPendingSummaryList)
         Dim cn As New Connection
         Dim cmd As SqlCommand
         Dim da As New SqlDataAdapter

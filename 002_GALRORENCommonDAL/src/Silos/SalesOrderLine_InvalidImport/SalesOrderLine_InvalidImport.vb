@@ -61,9 +61,9 @@ Public Class API
       Next
       If item.MasterData Is Nothing Then
         item.CacheItemID = Date.Now.Ticks
-        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16466)
-        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16466)
-        item.MaxRows = APSV.DataLayer.GetMaxRows(16466)
+        item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_InvalidImport)
+        item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_InvalidImport)
+        item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_InvalidImport)
         Dim cn As New Connection
         Dim cmd As SqlCommand
         Dim da As New SqlDataAdapter

@@ -62,9 +62,9 @@ Public Class API
 			' be run.
 			If requestItem.MasterData Is Nothing Then
 				requestItem.CacheItemID = Now.Ticks
-				requestItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20282)
-				requestItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20282)
-				requestItem.MaxRows = APSV.DataLayer.GetMaxRows(20282)
+				requestItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_InvalidServiceContractList)
+				requestItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_InvalidServiceContractList)
+				requestItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_InvalidServiceContractList)
 				Dim dbConnection As New Connection
 				Dim command As SqlCommand
 				Dim adapter As New SqlDataAdapter

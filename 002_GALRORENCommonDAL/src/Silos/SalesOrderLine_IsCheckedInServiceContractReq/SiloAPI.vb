@@ -123,9 +123,9 @@ Public Class API
 			' No MasterData means no cached entry was chosen, so the data is fetched.
 			If newItem.MasterData Is Nothing Then
 				newItem.CacheItemID = DateTime.Now.Ticks
-				newItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19569)
-				newItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19569)
-				newItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(19569)
+				newItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_IsCheckedInServiceContractReq)
+				newItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_IsCheckedInServiceContractReq)
+				newItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_IsCheckedInServiceContractReq)
 
 				Dim cn As New Connection
 				Dim da As New SqlDataAdapter

@@ -56,9 +56,9 @@ Public Class API
 
 			If requestItem.MasterData Is Nothing Then
 				requestItem.CacheItemID = Now.Ticks
-				requestItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19570)
-				requestItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19570)
-				requestItem.MaxRows = APSV.DataLayer.GetMaxRows(19570)
+				requestItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_IsCheckedInServiceContractReqSummary)
+				requestItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_IsCheckedInServiceContractReqSummary)
+				requestItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_IsCheckedInServiceContractReqSummary)
 				Dim dbConnection As New Connection
 				Dim command As SqlCommand
 				Dim adapter As New SqlDataAdapter

@@ -71,9 +71,9 @@ Public Class API
 
                 ' Ticks count 100-nanosecond units of the current local time.
                 IC.CacheItemID = Date.Now.Ticks
-                IC.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22376)
-                IC.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22376)
-                IC.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22376)
+                IC.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_LastCheckedIn)
+                IC.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_LastCheckedIn)
+                IC.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_LastCheckedIn)
 
                 Dim C As New Connection
                 Dim SDA As New Microsoft.Data.SqlClient.SqlDataAdapter

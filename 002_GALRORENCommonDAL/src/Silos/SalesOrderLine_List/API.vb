@@ -88,9 +88,9 @@ Public Class API
 
                 cacheItem.CacheItemID = Date.Now.Ticks
                 ' All three settings are read with the same key.
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16166)
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16166)
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16166)
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_List)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_List)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_List)
 
                 Dim dbConnection As Framework.Connection = New Framework.Connection()
                 Dim sqlcmd As SqlCommand

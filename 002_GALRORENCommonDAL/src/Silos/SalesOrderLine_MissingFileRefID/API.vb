@@ -98,13 +98,13 @@ Public Class API
                 resultCacheItem.CacheItemID = Date.Now.Ticks
 
                 ' setup query timeout
-                resultCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19122)
+                resultCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_MissingFileRefID)
 
                 ' setup cache expiry
-                resultCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19122)
+                resultCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_MissingFileRefID)
 
                 ' setup max rows
-                resultCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19122)
+                resultCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_MissingFileRefID)
 
                 ' housekeeping to make the logging easier
                 Dim Conn As New Connection

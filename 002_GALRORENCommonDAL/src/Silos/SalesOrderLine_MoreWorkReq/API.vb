@@ -199,9 +199,9 @@ Namespace Silos.SalesOrderLine_MoreWorkReq
                         .CacheItemID = Date.Now.Ticks
                         ' Timeout, expiry and row limit are all read with the same key, so they
                         ' change together.
-                        .QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22106)
-                        .CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22106)
-                        .MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(22106)
+                        .QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_MoreWorkReq)
+                        .CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_MoreWorkReq)
+                        .MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_MoreWorkReq)
                     End With
 
                     Dim dbConn As New DAL.Framework.Connection

@@ -81,9 +81,9 @@ Namespace Silos.SalesOrderLine_OperativeDestructionList
 
 					' The load time in ticks doubles as the item's id for CacheExists.
 					result.CacheItemID = Date.Now.Ticks
-					result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19625)
-					result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19625)
-					result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(19625)
+					result.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeDestructionList)
+					result.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeDestructionList)
+					result.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeDestructionList)
 
 					Dim conn As New Framework.Connection
 					Dim sqlCommand As SqlClient.SqlCommand

@@ -58,7 +58,7 @@ Namespace Silos.SalesOrderLine_OperativeProcessingCalc
 						sqlCommand.Connection = conn.Conn
 						sqlCommand.CommandType = CommandType.StoredProcedure
 						' A caller's timeout, when given, wins over the configured one.
-						sqlCommand.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(18047))
+						sqlCommand.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_OperativeProcessingCalc))
 						sqlCommand.CommandText = result.ProcName
 						sqlCommand.Parameters.AddRange(params.ToArray)
 

@@ -93,9 +93,9 @@ Namespace Silos.SalesOrderLine_OperativeProcessingList
                     ci.CacheItemID = Date.Now.Ticks
 
                     ' The same key is used for all three settings, so change them together.
-                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18048)
-                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18048)
-                    ci.MaxRows = APSV.DataLayer.GetMaxRows(18048)
+                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeProcessingList)
+                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeProcessingList)
+                    ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeProcessingList)
 
                     Dim dal As New Connection()
                     Dim da As New SqlDataAdapter

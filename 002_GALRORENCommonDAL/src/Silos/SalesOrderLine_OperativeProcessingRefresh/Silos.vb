@@ -47,7 +47,7 @@ Namespace Silos.SalesOrderLine_OperativeProcessingRefresh
           sqlCmd.Connection = conn.Conn
           sqlCmd.CommandType = CommandType.StoredProcedure
           ' A caller timeout takes precedence; Nothing falls back to the configured value.
-          sqlCmd.CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(19274))
+          sqlCmd.CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_OperativeProcessingRefresh))
           sqlCmd.CommandText = res.ProcName
           sqlCmd.Parameters.AddRange(sqlParameters.ToArray)
 
@@ -170,9 +170,9 @@ __DataPresent:
         'get & cache data
         If IOCacheItem.MasterData Is Nothing Then
           IOCacheItem.CacheItemID = Date.Now.Ticks
-          IOCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(18049)
-          IOCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(18049)
-          IOCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(18049)
+          IOCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeSummarySubTotalList)
+          IOCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeSummarySubTotalList)
+          IOCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeSummarySubTotalList)
 
           Dim conn As New Framework.Connection
           Dim sqlCmd As SqlCommand

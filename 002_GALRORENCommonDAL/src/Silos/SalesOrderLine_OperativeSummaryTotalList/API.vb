@@ -92,9 +92,9 @@ Namespace Silos.SalesOrderLine_OperativeSummaryTotalList
                     cacheEntry.CacheItemID = Date.Now.Ticks
                     ' All three limits are read with the same key, so timeout, expiry and row cap
                     ' come from one configuration entry.
-                    cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18050)
-                    cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18050)
-                    cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(18050)
+                    cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeSummaryTotalList)
+                    cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeSummaryTotalList)
+                    cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OperativeSummaryTotalList)
 
                     Dim connection As New Connection
                     Dim sqlComm As SqlCommand

@@ -56,7 +56,7 @@ Namespace Silos.SalesOrderLine_OriginalServiceContractID
                     End If
                     command.Connection = connection.Conn
                     command.CommandType = CommandType.StoredProcedure
-                    command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19591)
+                    command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_OriginalServiceContractID)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(parameters.ToArray)
                     ' Attached before ExecuteNonQuery so server messages raised while the

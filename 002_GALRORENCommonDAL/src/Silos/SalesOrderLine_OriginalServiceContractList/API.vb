@@ -62,9 +62,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19590)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19590)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(19590)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OriginalServiceContractList)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OriginalServiceContractList)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_OriginalServiceContractList)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

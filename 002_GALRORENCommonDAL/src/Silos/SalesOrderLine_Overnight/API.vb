@@ -58,7 +58,7 @@ Public Class API
                 End If
                 comm.Connection = conn.Conn
                 comm.CommandType = CommandType.StoredProcedure
-                comm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), APSV.DataLayer.GetQueryTimeout(17965))
+                comm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout.GetValueOrDefault(), APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_Overnight))
                 comm.CommandText = r.ProcName
                 comm.Parameters.AddRange(args.ToArray)
 

@@ -117,9 +117,9 @@ Public Class API
             If [Get].MasterData Is Nothing Then
 
                 [Get].CacheItemID = Date.Now.Ticks
-                [Get].QueryTimeout = APSV.DataLayer.GetQueryTimeout(19235)
-                [Get].CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19235)
-                [Get].MaxRows = APSV.DataLayer.GetMaxRows(19235)
+                [Get].QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingCheckInPhotoList)
+                [Get].CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingCheckInPhotoList)
+                [Get].MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingCheckInPhotoList)
 
                 Dim cn As New Connection
                 Dim cmd As SqlCommand

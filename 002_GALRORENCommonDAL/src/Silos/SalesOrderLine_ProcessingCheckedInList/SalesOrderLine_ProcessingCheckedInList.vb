@@ -113,9 +113,9 @@ Public Class API
             If newItem.MasterData Is Nothing Then
 
                 newItem.CacheItemID = Date.Now.Ticks
-                newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17146)
-                newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17146)
-                newItem.MaxRows = APSV.DataLayer.GetMaxRows(17146)
+                newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingCheckedInList)
+                newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingCheckedInList)
+                newItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingCheckedInList)
 
                 Dim conn As New Framework.Connection
                 Dim command As SqlCommand

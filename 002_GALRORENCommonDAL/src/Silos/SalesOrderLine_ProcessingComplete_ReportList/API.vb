@@ -104,9 +104,9 @@ Public Class API
                 newCacheItem.CacheItemID = DateTime.Now.Ticks
                 ' Timeout, expiry and row cap all come from the data layer settings under the same
                 ' key, so changing the key changes all three.
-                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17713)
-                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17713)
-                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(17713)
+                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingComplete_ReportList)
+                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingComplete_ReportList)
+                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingComplete_ReportList)
 
                 Dim db As New Connection
                 Dim cmd As SqlCommand

@@ -120,9 +120,9 @@ Public Class API
                 newCacheItem.CacheItemID = DateTime.Now.Ticks
                 ' Timeout, expiry and row cap come from the data layer settings under one shared
                 ' key.
-                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17142)
-                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17142)
-                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(17142)
+                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingDestructionList)
+                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingDestructionList)
+                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingDestructionList)
 
                 Dim db As New Connection
                 Dim cmd As SqlCommand

@@ -123,9 +123,9 @@ Namespace Silos.SalesOrderLine_ProcessingForeignAssetDecisionList
 				If CacheItem.MasterData Is Nothing Then
 					' Tick values give each new item its ID, which CacheExists looks up.
 					CacheItem.CacheItemID = Date.Now.Ticks
-					CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20486)
-					CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20486)
-					CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20486)
+					CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingForeignAssetDecisionList)
+					CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingForeignAssetDecisionList)
+					CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingForeignAssetDecisionList)
 					Dim Conn As New Connection
 					Dim Cmd As SqlCommand
 					Dim TableAdapter As New SqlDataAdapter

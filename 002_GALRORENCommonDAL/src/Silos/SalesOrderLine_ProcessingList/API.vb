@@ -94,9 +94,9 @@ Public Class API
       ' MasterData is Nothing here only when no cached entry was taken.
       If criteria.MasterData Is Nothing Then
         criteria.CacheItemID = Date.Now.Ticks
-        criteria.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17143)
-        criteria.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17143)
-        criteria.MaxRows = APSV.DataLayer.GetMaxRows(17143)
+        criteria.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingList)
+        criteria.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingList)
+        criteria.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingList)
 
         Dim connection As Framework.Connection = New Framework.Connection
         Dim command As SqlCommand

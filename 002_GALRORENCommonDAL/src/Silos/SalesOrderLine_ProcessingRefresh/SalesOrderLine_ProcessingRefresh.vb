@@ -73,7 +73,7 @@ Namespace Silos.SalesOrderLine_ProcessingRefresh
                     sqlCmd.CommandType = CommandType.StoredProcedure
                     ' CommandTimeout is in seconds. A caller-supplied value replaces the
                     ' configured one, and 0 means no limit.
-                    sqlCmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(19278))
+                    sqlCmd.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout, GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_ProcessingRefresh))
                     sqlCmd.CommandText = procResult.ProcName
 
                     sqlCmd.Parameters.AddRange(sqlparams.ToArray)

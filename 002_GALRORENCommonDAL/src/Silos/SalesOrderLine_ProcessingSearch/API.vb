@@ -84,9 +84,9 @@ Public Class API
 
                 ' Ticks become the ID that CacheExists looks up.
                 currentItem.CacheItemID = DateTime.Now.Ticks
-                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19849)
-                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19849)
-                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(19849)
+                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingSearch)
+                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingSearch)
+                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingSearch)
 
                 ' for SQL timing
                 Dim dbConnection = New Connection

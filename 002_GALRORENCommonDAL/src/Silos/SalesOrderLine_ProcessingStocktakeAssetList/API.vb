@@ -100,9 +100,9 @@ Public Class API
 
                 ' Ticks become the ID that CacheExists looks up.
                 currentItem.CacheItemID = DateTime.Now.Ticks
-                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20848)
-                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20848)
-                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(20848)
+                currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingStocktakeAssetList)
+                currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingStocktakeAssetList)
+                currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingStocktakeAssetList)
 
                 ' for SQL timing
                 Dim dbConnection = New Connection

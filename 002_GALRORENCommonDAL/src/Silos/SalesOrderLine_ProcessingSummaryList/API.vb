@@ -119,9 +119,9 @@ Partial Public Class API
 
 				' The ID is the current tick count, which CacheExists looks up.
 				matchItem.CacheItemID = DateTime.Now.Ticks
-				matchItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17144)
-				matchItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17144)
-				matchItem.MaxRows = APSV.DataLayer.GetMaxRows(17144)
+				matchItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingSummaryList)
+				matchItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingSummaryList)
+				matchItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ProcessingSummaryList)
 
 				Dim SQLConn As New Connection
 				Dim dataAdapter As New SqlDataAdapter

@@ -81,9 +81,9 @@ Public Class API
                 SearchCacheItem.CacheItemID = DateTime.Now.Ticks
 
                 ' The same key supplies the timeout, the expiry and the row cap.
-                SearchCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19576)
-                SearchCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19576)
-                SearchCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19576)
+                SearchCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_QuarantineList)
+                SearchCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_QuarantineList)
+                SearchCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_QuarantineList)
 
                 Dim SQLConnection As GALROREN.Common.DAL.Framework.Connection = New GALROREN.Common.DAL.Framework.Connection
                 Dim SQLCmd As SqlCommand

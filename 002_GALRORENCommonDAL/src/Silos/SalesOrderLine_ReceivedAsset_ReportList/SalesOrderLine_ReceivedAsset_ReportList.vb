@@ -72,9 +72,9 @@ Public Class API
 
                 newCacheItem.CacheItemID = DateTime.Now.Ticks
                 ' One key, 17714, selects timeout, cache expiry and row limit together.
-                newCacheItem.QueryTimeout = DataLayer.GetQueryTimeout(17714)
-                newCacheItem.CacheExpiryMins = DataLayer.GetCacheExpiryMins(17714)
-                newCacheItem.MaxRows = DataLayer.GetMaxRows(17714)
+                newCacheItem.QueryTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ReceivedAsset_ReportList)
+                newCacheItem.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ReceivedAsset_ReportList)
+                newCacheItem.MaxRows = DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ReceivedAsset_ReportList)
 
                 Dim conn As New Connection
                 Dim dbCmd As SqlClient.SqlCommand

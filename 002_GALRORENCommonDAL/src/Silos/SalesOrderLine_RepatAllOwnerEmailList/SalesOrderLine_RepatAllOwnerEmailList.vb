@@ -61,9 +61,9 @@ Public Class API
 
                 newCacheItem.CacheItemID = DateTime.Now.Ticks
                 ' One key, 20480, selects timeout, cache expiry and row limit together.
-                newCacheItem.QueryTimeout = DataLayer.GetQueryTimeout(20480)
-                newCacheItem.CacheExpiryMins = DataLayer.GetCacheExpiryMins(20480)
-                newCacheItem.MaxRows = DataLayer.GetMaxRows(20480)
+                newCacheItem.QueryTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAllOwnerEmailList)
+                newCacheItem.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAllOwnerEmailList)
+                newCacheItem.MaxRows = DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAllOwnerEmailList)
 
                 Dim conn As New Connection
                 Dim dbCmd As SqlClient.SqlCommand

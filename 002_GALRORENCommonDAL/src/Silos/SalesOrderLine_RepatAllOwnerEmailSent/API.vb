@@ -66,7 +66,7 @@ Public Class API
 
                 dbCmd.Connection = conn.Conn
                 dbCmd.CommandType = CommandType.StoredProcedure
-                dbCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20369)
+                dbCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_RepatAllOwnerEmailSent)
                 dbCmd.CommandText = result.ProcName
                 dbCmd.Parameters.AddRange(params.ToArray)
                 AddHandler dbCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -74,9 +74,9 @@ Namespace Silos.SalesOrderLine_RepatAssetActionList
                     result.CacheItemID = System.DateTime.Now.Ticks
                     ' The same key, 20413, selects the timeout, the expiry and the row cap for
                     ' this list.
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20413)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20413)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(20413)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetActionList)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetActionList)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetActionList)
 
                     Dim conn As New Connection, cmd As SqlCommand, adp As New SqlDataAdapter, t As New DataTable
                     Dim start As Long = System.DateTime.Now.Ticks

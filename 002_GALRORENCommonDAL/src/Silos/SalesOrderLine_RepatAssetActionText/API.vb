@@ -72,9 +72,9 @@ Public Class API
                 result.CacheItemID = System.DateTime.Now.Ticks
                 ' The key 20381 selects the timeout, the expiry and the row cap for this text
                 ' list.
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20381)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20381)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(20381)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetActionText)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetActionText)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetActionText)
 
                 Dim conn As New Connection, cmd As SqlCommand, adp As New SqlDataAdapter, t As New DataTable
                 Dim start As Long = System.DateTime.Now.Ticks

@@ -83,7 +83,7 @@ Namespace Silos.SalesOrderLine_RepatAssetDecision
                             With cmd
                                 .Connection = _CN.Conn
                                 .CommandType = CommandType.StoredProcedure
-                                .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20408)
+                                .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_RepatAssetDecision)
                                 .CommandText = Result.ProcName
                                 .Parameters.AddRange(Params.ToArray)
 

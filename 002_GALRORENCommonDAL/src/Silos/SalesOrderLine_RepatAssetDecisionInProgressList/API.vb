@@ -63,9 +63,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20427)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20427)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(20427)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetDecisionInProgressList)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetDecisionInProgressList)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetDecisionInProgressList)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

@@ -118,9 +118,9 @@ Namespace Silos.SalesOrderLine_RepatAssetDecisionReviewList
 				' MasterData is still Nothing only when no cached result was taken.
 				If HandledItem.MasterData Is Nothing Then
 					HandledItem.CacheItemID = Date.Now.Ticks
-					HandledItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20429)
-					HandledItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20429)
-					HandledItem.MaxRows = APSV.DataLayer.GetMaxRows(20429)
+					HandledItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetDecisionReviewList)
+					HandledItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetDecisionReviewList)
+					HandledItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetDecisionReviewList)
 
 					Dim c As New Connection
 					Dim ddc As New SqlDataAdapter

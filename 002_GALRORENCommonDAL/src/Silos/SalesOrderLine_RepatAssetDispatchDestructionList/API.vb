@@ -72,9 +72,9 @@ Public Class API
 
                 ReturnValue.CacheItemID = Now.Ticks
                 ' The same key is passed to all three settings lookups.
-                ReturnValue.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20394)
-                ReturnValue.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20394)
-                ReturnValue.MaxRows = APSV.DataLayer.GetMaxRows(20394)
+                ReturnValue.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetDispatchDestructionList)
+                ReturnValue.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetDispatchDestructionList)
+                ReturnValue.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatAssetDispatchDestructionList)
 
                 Dim dbConnection As New Connection
 

@@ -106,9 +106,9 @@ Public Class API
 
                 ReturnValue.CacheItemID = Now.Ticks
                 ' The same key is passed to all three settings lookups.
-                ReturnValue.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20384)
-                ReturnValue.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20384)
-                ReturnValue.MaxRows = APSV.DataLayer.GetMaxRows(20384)
+                ReturnValue.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatList)
+                ReturnValue.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatList)
+                ReturnValue.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatList)
 
                 Dim dbConnection As New Connection
 

@@ -59,7 +59,7 @@ Public Class API
                 With spCmd
                     .Connection = Conn.Conn
                     .CommandType = CommandType.StoredProcedure
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20371)
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_RepatSuggestedOwnerEmailSent)
                     .CommandText = ProcRes.ProcName
                     .Parameters.AddRange(spCmdParams.ToArray)
                 End With

@@ -85,9 +85,9 @@ Public Class API
             If cacheItem.MasterData Is Nothing Then
 
                 cacheItem.CacheItemID = Date.Now.Ticks
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20383)
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20383)
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20383)
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatSummaryList)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatSummaryList)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatSummaryList)
 
                 Dim _conn As New Connection
                 Dim _comm As SqlCommand

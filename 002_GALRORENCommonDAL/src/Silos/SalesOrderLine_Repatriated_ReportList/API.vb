@@ -88,9 +88,9 @@ Namespace Silos.SalesOrderLine_Repatriated_ReportList
                     item.CacheItemID = DateTime.Now.Ticks
                     ' Timeout, expiry and row limit are all read from the data layer settings
                     ' under one key.
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17715)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17715)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(17715)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Repatriated_ReportList)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Repatriated_ReportList)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Repatriated_ReportList)
                     Dim dbService As New Connection
                     Dim command As SqlCommand
                     Dim adaptor As New SqlDataAdapter

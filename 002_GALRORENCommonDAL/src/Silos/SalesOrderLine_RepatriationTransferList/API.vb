@@ -121,9 +121,9 @@ Namespace Silos.SalesOrderLine_RepatriationTransferList
                     item.CacheItemID = DateTime.Now.Ticks
                     ' Timeout, expiry and row limit are all read from the data layer settings
                     ' under one key.
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19074)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19074)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(19074)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatriationTransferList)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatriationTransferList)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_RepatriationTransferList)
                     Dim dbService As New Connection
                     Dim command As SqlCommand
                     Dim adaptor As New SqlDataAdapter

@@ -245,9 +245,9 @@ Public Class API
         ' ID.
         currentItem.CacheItemID = Date.Now.Ticks
         ' assign the query timeout, cache expiry & max rows
-        currentItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17132)
-        currentItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(17132)
-        currentItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(17132)
+        currentItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ReportList)
+        currentItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ReportList)
+        currentItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ReportList)
 
         Dim dlconn As New Framework.Connection
         Dim dlcmd As SqlClient.SqlCommand

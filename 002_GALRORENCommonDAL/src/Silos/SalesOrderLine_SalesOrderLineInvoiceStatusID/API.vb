@@ -64,7 +64,7 @@ Namespace Silos.SalesOrderLine_SalesOrderLineInvoiceStatusID
             cmdProcess.CommandType = CommandType.StoredProcedure
             ' The same number keys both the timeout lookup and the cache expiry save, so change
             ' both together.
-            cmdProcess.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22317)
+            cmdProcess.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_SalesOrderLineInvoiceStatusID)
             cmdProcess.CommandText = r.ProcName
             cmdProcess.Parameters.AddRange(ParameterList.ToArray)
 

@@ -138,9 +138,9 @@ Public Class API
                 method.CacheItemID = Date.Now.Ticks
                 ' These settings are read on each miss, so a change applies from the next uncached
                 ' call.
-                method.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19526)
-                method.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19526)
-                method.MaxRows = APSV.DataLayer.GetMaxRows(19526)
+                method.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ServiceContractID)
+                method.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ServiceContractID)
+                method.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ServiceContractID)
 
                 Dim methodConn As New Connection
                 Dim methodCmd As SqlCommand
@@ -281,7 +281,7 @@ Public Class API
 
                 methodCmd.Connection = methodConn.Conn
                 methodCmd.CommandType = CommandType.StoredProcedure
-                methodCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19528)
+                methodCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_ServiceContractID)
                 methodCmd.CommandText = Result.ProcName
 
                 methodCmd.Parameters.AddRange(procParams.ToArray)

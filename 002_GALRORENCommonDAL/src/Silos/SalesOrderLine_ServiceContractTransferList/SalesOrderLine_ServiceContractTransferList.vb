@@ -118,9 +118,9 @@ Namespace Silos.SalesOrderLine_ServiceContractTransferList
 					item.CacheItemID = DateTime.Now.Ticks
 					' All three settings are read with the same key, so changing it changes the
 					' timeout, the expiry and the row limit together.
-					item.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(19044)
-					item.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19044)
-					item.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(19044)
+					item.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ServiceContractTransferList)
+					item.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ServiceContractTransferList)
+					item.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ServiceContractTransferList)
 					Dim connection As DAL.Framework.Connection = New DAL.Framework.Connection
 					Dim command As SqlClient.SqlCommand
 					Dim adapter As SqlClient.SqlDataAdapter = New SqlClient.SqlDataAdapter

@@ -102,9 +102,9 @@ Public Class API
 
 				' The tick count becomes the id checked by CacheExists.
 				_cacheItem.CacheItemID = Date.Now.Ticks
-				_cacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16447)
-				_cacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16447)
-				_cacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(16447)
+				_cacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_SimpleList)
+				_cacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_SimpleList)
+				_cacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_SimpleList)
 
 				Dim conn As New DAL.Framework.Connection
 				Dim cmd As SqlClient.SqlCommand

@@ -91,9 +91,9 @@ Public Class API
 
                 ' The tick count becomes the id checked by CacheExists.
                 _cacheItem.CacheItemID = Date.Now.Ticks
-                _cacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19835)
-                _cacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19835)
-                _cacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(19835)
+                _cacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_StockLayerStockLocationEditor)
+                _cacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_StockLayerStockLocationEditor)
+                _cacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_StockLayerStockLocationEditor)
 
                 Dim conn As New DAL.Framework.Connection
                 Dim cmd As SqlClient.SqlCommand

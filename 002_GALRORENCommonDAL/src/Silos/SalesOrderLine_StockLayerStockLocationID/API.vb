@@ -127,7 +127,7 @@ Optional ScreenStockCageStockLocationID As Integer? = Nothing) As Framework.Proc
 
 				cmd.Connection = conn.Conn
 				cmd.CommandType = CommandType.StoredProcedure
-				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17880)
+				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_StockLayerStockLocationID)
 				cmd.CommandText = procResult.ProcName
 				cmd.Parameters.AddRange(paramList.ToArray)
 

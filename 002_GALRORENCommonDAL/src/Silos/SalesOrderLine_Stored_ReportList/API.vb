@@ -80,9 +80,9 @@ Namespace Silos.SalesOrderLine_Stored_ReportList
 
 					'Set default cachekey parameters.
 					cacheKey.CacheItemID = Date.Now.Ticks
-					cacheKey.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17716)
-					cacheKey.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(17716)
-					cacheKey.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(17716)
+					cacheKey.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Stored_ReportList)
+					cacheKey.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Stored_ReportList)
+					cacheKey.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Stored_ReportList)
 
 					'Retrieve data from database with C/P DALReaderSub.
 					Dim conn As New GALROREN.Common.DAL.Framework.Connection

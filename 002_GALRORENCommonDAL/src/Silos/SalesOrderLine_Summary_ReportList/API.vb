@@ -96,9 +96,9 @@ Namespace Silos.SalesOrderLine_Summary_ReportList
 					cacheKey.CacheItemID = Date.Now.Ticks
 					' All three settings are read with the same id. Only a new item gets them; a
 					' reused item keeps the values it was loaded with.
-					cacheKey.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17717)
-					cacheKey.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(17717)
-					cacheKey.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(17717)
+					cacheKey.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Summary_ReportList)
+					cacheKey.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Summary_ReportList)
+					cacheKey.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Summary_ReportList)
 
 					'Retrieve data from database with C/P DALReaderSub.
 					Dim conn As New GALROREN.Common.DAL.Framework.Connection

@@ -91,9 +91,9 @@ Namespace Silos.SalesOrderLine_TriageAsset_ReportList
                     ' The creation time in ticks becomes the id that CacheExists looks up.
                     Result.CacheItemID = Date.Now.Ticks
                     ' All three settings are read with the same key, 17718.
-                    Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17718)
-                    Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17718)
-                    Result.MaxRows = APSV.DataLayer.GetMaxRows(17718)
+                    Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_TriageAsset_ReportList)
+                    Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_TriageAsset_ReportList)
+                    Result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_TriageAsset_ReportList)
 
                     Dim Connection As New Connection
                     Dim oSQLCommand As SqlClient.SqlCommand

@@ -103,7 +103,7 @@ Namespace Silos.SalesOrderLine_UndoApproveAllForDispatch
                     'Load properties
                     command.Connection = conn.Conn
                     command.CommandType = CommandType.StoredProcedure
-                    command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20200)
+                    command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_UndoApproveAllForDispatch)
                     command.CommandText = proc.ProcName
                     command.Parameters.AddRange(params.ToArray)
 

@@ -65,7 +65,7 @@ Public Class API
 
                 sqlCommand.Connection = conn.Conn
                 sqlCommand.CommandType = CommandType.StoredProcedure
-                sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20284)
+                sqlCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_UndoDestructionApproval)
                 sqlCommand.CommandText = pr.ProcName
 
                 sqlCommand.Parameters.AddRange(spParameters.ToArray)

@@ -129,9 +129,9 @@ Public Function [Get](Optional AssetModelID as Integer? = Nothing, Optional Asse
             If c.MasterData is Nothing   
                 c.CacheItemID = DateTime.Now.Ticks
                 ' The same key, 20199, is used for the timeout, the expiry and the row limit.
-                c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20199)
-                c.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20199)
-                c.MaxRows = APSV.DataLayer.GetMaxRows(20199)
+                c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_UndoDispatchApprovalList)
+                c.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_UndoDispatchApprovalList)
+                c.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_UndoDispatchApprovalList)
                 
                 Dim conn As New Connection
                 Dim cmd As SqlCommand

@@ -83,7 +83,7 @@ Public Class API
           If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
           sqlCmd.Connection = conn.Conn
           sqlCmd.CommandType = CommandType.StoredProcedure
-          sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21337)
+          sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderLine_UndoForeignAssetDecision)
           sqlCmd.CommandText = result.ProcName
           sqlCmd.Parameters.AddRange(parameterList.ToArray)
 

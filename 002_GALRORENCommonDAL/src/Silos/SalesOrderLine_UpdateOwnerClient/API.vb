@@ -83,7 +83,7 @@ Public Class API
                     'setup command
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(21411)
+                    cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_UpdateOwnerClient)
                     cmd.CommandText = result.ProcName
 
                     cmd.Parameters.AddRange(sqlParams.ToArray)

@@ -86,7 +86,7 @@ Namespace Silos.SalesOrderLine_UpdateServiceContract
                     sqlCmd.Connection = _conn.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
                     ' The same 20120 value is passed to DBWebCacheExpiry.Save below.
-                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20120)
+                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrderLine_UpdateServiceContract)
                     sqlCmd.CommandText = result.ProcName
                     sqlCmd.Parameters.AddRange(parameters.ToArray)
 

@@ -90,9 +90,9 @@ Namespace Silos.SalesOrderLine_ValidImport
                     ' The entry id is the current tick count. Entries created within the same tick
                     ' share an id.
                     CacheItem.CacheItemID = Date.Now.Ticks
-                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16467)
-                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16467)
-                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16467)
+                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ValidImport)
+                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ValidImport)
+                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_ValidImport)
 
                     Dim oConn As New Connection
                     Dim sqlCommand As SqlCommand

@@ -95,9 +95,9 @@ Namespace Silos.SalesOrderLine_Validate
                     ' The entry id is the current tick count, so two entries created within the
                     ' same tick get the same id.
                     CacheItem.CacheItemID = Date.Now.Ticks
-                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19807)
-                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19807)
-                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(19807)
+                    CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Validate)
+                    CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Validate)
+                    CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_Validate)
 
                     Dim oConn As New Connection
                     Dim sqlCommand As SqlCommand

@@ -102,9 +102,9 @@ Namespace Silos.SalesOrderLine_WebAuditTrail
                     'Populate Metadata
                     resultItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row cap are all read with the same key.
-                    resultItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22581)
-                    resultItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22581)
-                    resultItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22581)
+                    resultItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLine_WebAuditTrail)
+                    resultItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLine_WebAuditTrail)
+                    resultItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLine_WebAuditTrail)
 
 
                     'Call Procedure

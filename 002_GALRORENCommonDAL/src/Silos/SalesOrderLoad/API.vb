@@ -81,9 +81,9 @@ Public Class API
 				'The correctness of the data in the front end is paramount. AppCaching provides a massive performance bonus to this system, which is vital. However, there are some instances where we will
 				'by-pass the cache and fetch the data straight from the database. One current example is getting the current PAYE table against an employee record. This needs to be 100% up to date. In cases
 				'such as this, the CacheExpiryMins will be set to zero and the DataLayer will not save the cache as it's value will be zero.
-				Item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20460)
-				Item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20460)
-				Item.MaxRows = APSV.DataLayer.GetMaxRows(20460)
+				Item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetSalesOrderLoad)
+				Item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetSalesOrderLoad)
+				Item.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetSalesOrderLoad)
 
 				Dim cn As New Connection
 				Dim sqlCmd As SqlCommand
@@ -191,7 +191,7 @@ Public Class API
 				If cn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then
 					Throw New Exception(cn.ConnectionError)
 				End If
-				sqlCmd = New SqlCommand() With {.Connection = cn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20461), .CommandText = ProcResult.ProcName}
+				sqlCmd = New SqlCommand() With {.Connection = cn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveSalesOrderLoad), .CommandText = ProcResult.ProcName}
 				sqlCmd.Parameters.AddRange(SQLParameters.ToArray)
 				sqlCmd.ExecuteNonQuery()
 

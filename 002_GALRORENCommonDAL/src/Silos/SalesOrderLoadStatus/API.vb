@@ -66,9 +66,9 @@ Namespace Silos.SalesOrderLoadStatus
                     'Populate Metadata
                     resultItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row cap are all read with the same key.
-                    resultItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20476)
-                    resultItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20476)
-                    resultItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20476)
+                    resultItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLoadStatus)
+                    resultItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLoadStatus)
+                    resultItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLoadStatus)
 
 
                     'Call Procedure

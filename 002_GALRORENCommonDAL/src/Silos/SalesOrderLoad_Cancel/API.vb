@@ -61,7 +61,7 @@ Public Class API
                 objCommand.Connection = objConnection.Conn
                 objCommand.CommandType = CommandType.StoredProcedure
                 ' The same value is passed to DBWebCacheExpiry.Save after the call.
-                objCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20481)
+                objCommand.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrderLoad_Cancel)
                 objCommand.CommandText = objProcResult.ProcName
                 objCommand.Parameters.AddRange(arrParameters.ToArray)
                 AddHandler objCommand.Connection.InfoMessage, New SqlInfoMessageEventHandler(AddressOf Proc_InfoMessage)

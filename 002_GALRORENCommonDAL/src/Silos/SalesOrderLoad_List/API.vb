@@ -80,9 +80,9 @@ Namespace Silos.SalesOrderLoad_List
 
           ' The fetch time in ticks becomes the id that CacheExists looks up.
           returnCacheItem.CacheItemID = DateTime.Now.Ticks
-          returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20462)
-          returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20462)
-          returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20462)
+          returnCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLoad_List)
+          returnCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLoad_List)
+          returnCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLoad_List)
 
           Dim conn As New Framework.Connection
           Dim cmd As SqlCommand

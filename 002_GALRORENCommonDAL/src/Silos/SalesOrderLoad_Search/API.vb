@@ -81,9 +81,9 @@ Namespace Silos.SalesOrderLoad_Search
           cacheItem.CacheItemID = DateTime.Now.Ticks
 
           ' The same key selects the timeout, the expiry and the row limit.
-          cacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20478)
-          cacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20478)
-          cacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20478)
+          cacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderLoad_Search)
+          cacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderLoad_Search)
+          cacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderLoad_Search)
 
           Dim db As New Connection
           Dim cmd As SqlCommand

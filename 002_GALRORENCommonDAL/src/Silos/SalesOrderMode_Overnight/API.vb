@@ -68,7 +68,7 @@ Namespace Silos.SalesOrderMode_Overnight
           cmd.CommandType = CommandType.StoredProcedure
           ' The timeout is in seconds. An override of 3600 gives 3600, and Nothing uses the
           ' configured value. In SqlClient, 0 means no limit.
-          cmd.CommandTimeout = If(OverrideQueryTimeout IsNot Nothing, CInt(OverrideQueryTimeout), Common.Helpers.APSV.DataLayer.GetQueryTimeout(21851))
+          cmd.CommandTimeout = If(OverrideQueryTimeout IsNot Nothing, CInt(OverrideQueryTimeout), Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderMode_Overnight))
           cmd.CommandText = procResult.ProcName
           cmd.Parameters.AddRange(_ProcParams.ToArray)
 

@@ -90,7 +90,7 @@ Namespace Silos.SalesOrderMode_Update
                     cmd.CommandType = CommandType.StoredProcedure
                     ' 16674 is also the key passed to DBWebCacheExpiry.Save below; keep the two in
                     ' step.
-                    cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16674)
+                    cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderMode_Update)
                     cmd.CommandText = ProcResult.ProcName
 
                     ' Add the parameters to the procedure.

@@ -86,9 +86,9 @@ Namespace Silos.SalesOrderStatus
                     NewCacheItem.CacheItemID = DateTime.Now.Ticks
                     ' 16350 is the key for the timeout, the expiry minutes and the row limit
                     ' alike; change all three together.
-                    NewCacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16350)
-                    NewCacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16350)
-                    NewCacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(16350)
+                    NewCacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderStatus)
+                    NewCacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderStatus)
+                    NewCacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderStatus)
 
                     ' Part 4: Retrieve the source data.
 

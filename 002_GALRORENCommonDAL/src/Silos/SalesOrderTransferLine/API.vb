@@ -96,7 +96,7 @@ Namespace Silos.SalesOrderTransferLine
 
                     Cmd = New SqlCommand With {.Connection = Conn.Conn,
                                             .CommandType = CommandType.StoredProcedure,
-                                            .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18726),
+                                            .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_SaveSalesOrderTransferLine),
                                             .CommandText = ProcResult.ProcName}
 
                     Cmd.Parameters.AddRange(Parameters.ToArray)
@@ -199,7 +199,7 @@ Namespace Silos.SalesOrderTransferLine
 
                     Dim Cmd As SqlCommand = New SqlCommand With {.Connection = Conn.Conn,
                                             .CommandType = CommandType.StoredProcedure,
-                                            .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18722),
+                                            .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_DeleteSalesOrderTransferLine),
                                             .CommandText = ProcResult.ProcName}
 
                     Cmd.Parameters.AddRange(Parameters.ToArray)

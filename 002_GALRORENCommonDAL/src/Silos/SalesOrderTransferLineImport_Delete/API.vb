@@ -87,7 +87,7 @@ Namespace Silos.SalesOrderTransferLineImport_Delete
                     End If
                     Cmd.Connection = Conn.Conn
                     Cmd.CommandType = CommandType.StoredProcedure
-                    Cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18744)
+                    Cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrderTransferLineImport_Delete)
                     Cmd.CommandText = ProcResult.ProcName
                     Cmd.Parameters.AddRange(Parameters.ToArray)
 

@@ -85,7 +85,7 @@ Namespace Silos.SalesOrderTransferLineImport_DeleteInvalid
                     cmd.CommandType = CommandType.StoredProcedure
                     ' 18750 is also the key passed to DBWebCacheExpiry.Save below; change both
                     ' together.
-                    cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18750)
+                    cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderTransferLineImport_DeleteInvalid)
                     cmd.CommandText = ProcResult.ProcName
 
                     ' Add the parameters to the procedure.

@@ -86,7 +86,7 @@ Namespace Silos.SalesOrderTransferLineImport_Validate
                     End If
                     Cmd.Connection = Conn.Conn
                     Cmd.CommandType = CommandType.StoredProcedure
-                    Cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(18746)
+                    Cmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrderTransferLineImport_Validate)
                     Cmd.CommandText = ProcResult.ProcName
                     Cmd.Parameters.AddRange(Parameters.ToArray)
 

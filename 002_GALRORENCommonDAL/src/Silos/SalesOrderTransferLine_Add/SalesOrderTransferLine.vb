@@ -82,7 +82,7 @@ Public Class API
           _command.CommandType = CommandType.StoredProcedure
           ' The same id is used for the timeout lookup and for DBWebCacheExpiry.Save, so keep the
           ' two values equal.
-          _command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20338)
+          _command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderTransferLine_Commit)
           _command.CommandText = _procResult.ProcName
           _command.Parameters.AddRange(_spParams.ToArray)
 
@@ -238,7 +238,7 @@ Public Class API
           _command.Connection = _conn.Conn
           _command.CommandType = CommandType.StoredProcedure
           ' Keep this id equal to the one passed to DBWebCacheExpiry.Save below.
-          _command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(18751)
+          _command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderTransferLine_Delete)
           _command.CommandText = _procResult.ProcName
           _command.Parameters.AddRange(_spParams.ToArray)
 

@@ -96,7 +96,7 @@ Partial Public Class API
 				Command.Connection = Connection.Conn
 				Command.CommandType = CommandType.StoredProcedure
 				' Uses the same number that is passed to the web cache expiry save below.
-				Command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(19075)
+				Command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrderTransferLine_AddAllRepatriation)
 				Command.CommandText = ProcResult.ProcName
 				Command.Parameters.AddRange(Parameters.ToArray)
 

@@ -93,7 +93,7 @@ Public Class API
           command.CommandType = CommandType.StoredProcedure
           ' The same number goes to GetQueryTimeout and DBWebCacheExpiry.Save, so change both
           ' together.
-          command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19076)
+          command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrderTransferLine_AddAllServiceContract)
           command.CommandText = proc.ProcName
           command.Parameters.AddRange(params.ToArray)
           AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -71,9 +71,9 @@ Namespace Silos.SalesOrderTransferLine_InvalidImport
 
                     ' The same settings key feeds the timeout, the expiry and the row limit.
                     item.CacheItemID = DateTime.Now.Ticks
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18742)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18742)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(18742)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderTransferLine_InvalidImport)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderTransferLine_InvalidImport)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderTransferLine_InvalidImport)
                     Dim connectionService As New Connection()
                     Dim command As SqlClient.SqlCommand
                     Dim adapter As New SqlClient.SqlDataAdapter

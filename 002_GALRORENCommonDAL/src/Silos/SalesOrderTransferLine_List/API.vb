@@ -72,9 +72,9 @@ Namespace Silos.SalesOrderTransferLine_List
                 If item.MasterData Is Nothing Then
 
                     item.CacheItemID = DateTime.Now.Ticks
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18737)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18737)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(18737)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderTransferLine_List)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderTransferLine_List)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderTransferLine_List)
                     Dim connectionService As New Connection()
                     Dim command As SqlClient.SqlCommand
                     Dim adapter As New SqlClient.SqlDataAdapter

@@ -83,9 +83,9 @@ Namespace Silos.SalesOrderTransferLine_ValidImport
           ' The load time in ticks serves as the id that CacheExists looks up.
           cacheItem.CacheItemID = DateTime.Now.Ticks
           ' The timeout, expiry and row cap all come from settings for 18743.
-          cacheItem.QueryTimeout = DataLayer.GetQueryTimeout(18743)
-          cacheItem.CacheExpiryMins = DataLayer.GetCacheExpiryMins(18743)
-          cacheItem.MaxRows = DataLayer.GetMaxRows(18743)
+          cacheItem.QueryTimeout = DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderTransferLine_ValidImport)
+          cacheItem.CacheExpiryMins = DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderTransferLine_ValidImport)
+          cacheItem.MaxRows = DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderTransferLine_ValidImport)
 
           Dim conn As New Framework.Connection
           Dim cmd As SqlClient.SqlCommand

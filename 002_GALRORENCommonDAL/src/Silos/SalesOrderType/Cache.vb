@@ -72,9 +72,9 @@ Namespace Silos.SalesOrderType
                 If cacheItem.MasterData Is Nothing Then
                     ' The load time in ticks serves as the item's ID, which CacheExists looks up.
                     cacheItem.CacheItemID = DateTime.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18956)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18956)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(18956)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrderType)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrderType)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrderType)
 
                     ' we need to load it
                     Dim conn As New Framework.Connection

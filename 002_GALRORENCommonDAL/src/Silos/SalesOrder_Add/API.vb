@@ -66,9 +66,9 @@ Namespace Silos.SalesOrder_Add
           ' Ticks give the cache id. Items created within the same tick get the same id.
           item.CacheItemID = Date.Now.Ticks
 
-          item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22523)
-          item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22523)
-          item.MaxRows = APSV.DataLayer.GetMaxRows(22523)
+          item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrder_Add)
+          item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrder_Add)
+          item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrder_Add)
 
           Dim conn As New Connection
           Dim dataAdapter As New SqlDataAdapter

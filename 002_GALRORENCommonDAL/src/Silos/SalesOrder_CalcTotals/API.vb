@@ -101,7 +101,7 @@ Namespace Silos.SalesOrder_CalcTotals
           saveCmd.CommandType = CommandType.StoredProcedure
           ' 16318 is also passed to DBWebCacheExpiry.Save below, so both uses must change
           ' together.
-          saveCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16318)
+          saveCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrder_CalcTotals)
           saveCmd.CommandText = result.ProcName
           saveCmd.Parameters.AddRange(sqlParams.ToArray())
           ' Server info and print messages from the procedure are collected while it runs.

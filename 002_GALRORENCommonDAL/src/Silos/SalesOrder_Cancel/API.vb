@@ -59,7 +59,7 @@ Public Class API
                 End If
                 comm.Connection = conn.Conn
                 comm.CommandType = CommandType.StoredProcedure
-                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16323)
+                comm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrder_Cancel)
                 comm.CommandText = r.ProcName
                 comm.Parameters.AddRange(args.ToArray)
 

@@ -57,7 +57,7 @@ Namespace Silos.SalesOrder_CheckIn
                     With command
                         .Connection = connection.Conn
                         .CommandType = CommandType.StoredProcedure
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16325)
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrder_CheckIn)
                         .CommandText = result.ProcName
                         .Parameters.AddRange(parameters.ToArray)
                     End With

@@ -56,7 +56,7 @@ Public Class API
 
                 sqlCommand.Connection = SQLConnection.Conn
                 sqlCommand.CommandType = CommandType.StoredProcedure
-                sqlCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16320)
+                sqlCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessSalesOrder_Confirm)
                 sqlCommand.CommandText = oProcResult.ProcName
                 sqlCommand.Parameters.AddRange(sqlParameters.ToArray)
                 AddHandler sqlCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -72,9 +72,9 @@ Namespace Silos.SalesOrder_ConsignmentRecipientList
                 If oCacheItem.MasterData Is Nothing Then
 
                     oCacheItem.CacheItemID = Date.Now.Ticks
-                    oCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16658)
-                    oCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16658)
-                    oCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16658)
+                    oCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrder_ConsignmentRecipientList)
+                    oCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrder_ConsignmentRecipientList)
+                    oCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrder_ConsignmentRecipientList)
 
                     Dim oConn As New Connection
                     Dim dataAdapter As New SqlDataAdapter

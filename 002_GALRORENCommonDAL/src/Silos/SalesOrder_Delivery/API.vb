@@ -75,7 +75,7 @@ Public Class API
 
             command.Connection = oConn.Conn
             command.CommandType = CommandType.StoredProcedure
-            command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16301)
+            command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrder_Delivery)
             command.CommandText = oProcResult.ProcName
             command.Parameters.AddRange(parameters.ToArray())
             AddHandler command.Connection.InfoMessage, AddressOf Proc_InfoMessage

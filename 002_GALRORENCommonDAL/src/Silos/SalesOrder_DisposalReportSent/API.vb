@@ -72,7 +72,7 @@ Public Class API
                 '// Configure new command
                 With Command
                     .CommandType = CommandType.StoredProcedure
-                    .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16654)
+                    .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrder_DisposalReportSent)
                     .CommandText = pResult.ProcName
                     .Parameters.AddRange(spParams.ToArray())
                 End With

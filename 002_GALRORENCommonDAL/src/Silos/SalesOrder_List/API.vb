@@ -124,9 +124,9 @@ Public Class API
 			' Data is still empty only when no cached entry matched, so the database is queried.
 			If CacheItem.MasterData Is Nothing Then
 				CacheItem.CacheItemID = DateTime.Now.Ticks
-				CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16165)
-				CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16165)
-				CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16165)
+				CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrder_List)
+				CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrder_List)
+				CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrder_List)
 				Using conn As New GALROREN.Common.DAL.Framework.Connection
 					Dim sqlComm As SqlCommand
 					Using da As New SqlDataAdapter

@@ -69,10 +69,10 @@ Namespace Silos.SalesOrder_OriginatorRecipientList
 
           ' This tick count becomes the id that CacheExists looks up.
           resultItem.CacheItemID = Date.Now.Ticks
-          resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16659)
-          resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16659)
+          resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrder_OriginatorRecipientList)
+          resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrder_OriginatorRecipientList)
 
-          resultItem.MaxRows = APSV.DataLayer.GetMaxRows(16659)
+          resultItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrder_OriginatorRecipientList)
 
           Dim conn As New Framework.Connection
           Dim cmd As SqlClient.SqlCommand

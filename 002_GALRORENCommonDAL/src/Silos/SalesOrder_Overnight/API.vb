@@ -52,7 +52,7 @@ Namespace Silos.SalesOrder_Overnight
               .Connection = conn.Conn
               .CommandType = CommandType.StoredProcedure
               ' A supplied override always takes precedence over the configured timeout.
-              .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(21850))
+              .CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrder_Overnight))
               .CommandText = result.ProcName
               .Parameters.AddRange(parameters.ToArray)
 

@@ -42,7 +42,7 @@ Namespace Silos.SalesOrder_Refresh
                     If DBConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(DBConn.ConnectionError)
                     DBComm.Connection = DBConn.Conn
                     DBComm.CommandType = CommandType.StoredProcedure
-                    DBComm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(19276))
+                    DBComm.CommandTimeout = If(OverrideQueryTimeout.HasValue, OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrder_Refresh))
                     DBComm.CommandText = procResult.ProcName
                     DBComm.Parameters.AddRange(Parameters.ToArray)
 

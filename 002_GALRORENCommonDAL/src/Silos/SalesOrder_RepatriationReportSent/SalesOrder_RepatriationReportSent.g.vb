@@ -44,7 +44,7 @@ Namespace Silos.SalesOrder_RepatriationReportSent
                     If DBConn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(DBConn.ConnectionError)
                     DBComm.Connection = DBConn.Conn
                     DBComm.CommandType = CommandType.StoredProcedure
-                    DBComm.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(16655)
+                    DBComm.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessSalesOrder_RepatriationReportSent)
                     DBComm.CommandText = procResult.ProcName
                     DBComm.Parameters.AddRange(Parameters.ToArray)
 

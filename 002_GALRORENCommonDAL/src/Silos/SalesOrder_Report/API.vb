@@ -88,9 +88,9 @@ Namespace Silos.SalesOrder_Report
 
                     ' The ticks at load time become the ID that CacheExists checks.
                     r.CacheItemID = Date.Now.Ticks
-                    r.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16648)
-                    r.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16648)
-                    r.MaxRows = APSV.DataLayer.GetMaxRows(16648)
+                    r.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrder_Report)
+                    r.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrder_Report)
+                    r.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrder_Report)
 
                     Dim BD As Connection = New Connection
                     Dim SCR As SqlCommand

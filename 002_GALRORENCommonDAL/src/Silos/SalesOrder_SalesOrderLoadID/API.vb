@@ -79,7 +79,7 @@ Namespace Silos.SalesOrder_SalesOrderLoadID
                     SCR = New SqlCommand With {
                         .Connection = BD.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20487),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveSalesOrder_SalesOrderLoadID),
                         .CommandText = r.ProcName
                     }
                     SCR.Parameters.AddRange(Parameters.ToArray)

@@ -84,9 +84,9 @@ Namespace Silos.SalesOrder_SalesOrderLoadList
 
                     ' The tick count at fetch time becomes the ID that CacheExists looks up.
                     cacheResult.CacheItemID = Date.Now.Ticks
-                    cacheResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20489)
-                    cacheResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20489)
-                    cacheResult.MaxRows = APSV.DataLayer.GetMaxRows(20489)
+                    cacheResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrder_SalesOrderLoadList)
+                    cacheResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrder_SalesOrderLoadList)
+                    cacheResult.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrder_SalesOrderLoadList)
 
                     Dim conn As New Connection
                     Dim sqlComm As SqlCommand

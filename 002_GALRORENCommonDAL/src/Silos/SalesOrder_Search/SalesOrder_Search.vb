@@ -112,9 +112,9 @@ Namespace Silos.SalesOrder_Search
 
                     ' The tick count at fetch time becomes the ID that CacheExists looks up.
                     cacheResult.CacheItemID = Date.Now.Ticks
-                    cacheResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16217)
-                    cacheResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16217)
-                    cacheResult.MaxRows = APSV.DataLayer.GetMaxRows(16217)
+                    cacheResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSalesOrder_Search)
+                    cacheResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSalesOrder_Search)
+                    cacheResult.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSalesOrder_Search)
 
                     Dim conn As New Connection
                     Dim sqlComm As SqlCommand

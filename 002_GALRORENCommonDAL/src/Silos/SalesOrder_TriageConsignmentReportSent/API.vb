@@ -63,7 +63,7 @@ Public Class API
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
                 ' Uses the same 16656 as the DBWebCacheExpiry.Save call below.
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16656)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrder_TriageConsignmentReportSent)
                 cmd.CommandText = p.ProcName
                 cmd.Parameters.AddRange(sqlParameters.ToArray)
                     'execute query

@@ -58,7 +58,7 @@ Namespace Silos.SalesOrder_TriageOriginatorReportSent
           'configure command
           cmd.CommandType = CommandType.StoredProcedure
           ' The same key is passed to the cache-expiry save below.
-          cmd.CommandTimeout = Core.Helpers.APSV.DataLayer.GetQueryTimeout(16657)
+          cmd.CommandTimeout = Core.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessSalesOrder_TriageOriginatorReportSent)
           cmd.CommandText = procres.ProcName
 
           'add params

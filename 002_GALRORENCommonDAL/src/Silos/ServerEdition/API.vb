@@ -99,9 +99,9 @@ Namespace Silos.ServerEdition
                '============================================================================================
                lItem.CacheItemID = DateTime.Now.Ticks
                ' One key drives timeout, expiry and row cap.
-               lItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16104)
-               lItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16104)
-               lItem.MaxRows = APSV.DataLayer.GetMaxRows(16104)
+               lItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetServerEdition)
+               lItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetServerEdition)
+               lItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetServerEdition)
 
                Dim lDB As New Connection
                Dim lCmd As SqlClient.SqlCommand

@@ -88,9 +88,9 @@ Namespace Silos.ServiceContract
 
           'Initialise cache retrieval
           gcri.CacheItemID = Date.Now.Ticks
-          gcri.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16167)
-          gcri.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16167)
-          gcri.MaxRows = APSV.DataLayer.GetMaxRows(16167)
+          gcri.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetServiceContract)
+          gcri.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetServiceContract)
+          gcri.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetServiceContract)
 
           'Fetch from Database
           Dim conn As New Connection
@@ -235,7 +235,7 @@ Namespace Silos.ServiceContract
           conCommand = New SqlCommand() With {
                                               .Connection = conn.Conn,
                                               .CommandType = CommandType.StoredProcedure,
-                                              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16187),
+                                              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveServiceContract),
                                               .CommandText = pr.ProcName
                                               }
           conCommand.Parameters.AddRange(SqlParams.ToArray)
@@ -317,7 +317,7 @@ Namespace Silos.ServiceContract
           conCommand = New SqlCommand() With {
                                               .Connection = conn.Conn,
                                               .CommandType = CommandType.StoredProcedure,
-                                              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16175),
+                                              .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteServiceContract),
                                               .CommandText = pr.ProcName
                                               }
           conCommand.Parameters.AddRange(SqlParams.ToArray)

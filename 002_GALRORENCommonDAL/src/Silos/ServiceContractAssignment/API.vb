@@ -113,9 +113,9 @@ Namespace Silos.ServiceContractAssignment
                lItem.CacheItemID = DateTime.Now.Ticks
                ' One key drives timeout, expiry and row cap, so all three settings for this read
                ' come from the same configuration entry.
-               lItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20044)
-               lItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20044)
-               lItem.MaxRows = APSV.DataLayer.GetMaxRows(20044)
+               lItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetServiceContractAssignment)
+               lItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetServiceContractAssignment)
+               lItem.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetServiceContractAssignment)
 
                Dim lDB As New Connection
                Dim lCmd As SqlClient.SqlCommand
@@ -280,7 +280,7 @@ Namespace Silos.ServiceContractAssignment
                lCmd = New SqlClient.SqlCommand With {
                   .Connection = lDB.Conn,
                   .CommandType = CommandType.StoredProcedure,
-                  .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16223),
+                  .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveServiceContractAssignment),
                   .CommandText = lProc.ProcName
                }
 
@@ -388,7 +388,7 @@ Namespace Silos.ServiceContractAssignment
                lCmd = New SqlClient.SqlCommand With {
                   .Connection = lDB.Conn,
                   .CommandType = CommandType.StoredProcedure,
-                  .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20027),
+                  .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteServiceContractAssignment),
                   .CommandText = lProc.ProcName
                }
 

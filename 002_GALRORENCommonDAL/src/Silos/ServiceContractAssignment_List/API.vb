@@ -113,9 +113,9 @@ Namespace Silos.ServiceContractAssignment_List
 
                     ' The current ticks become the ID that CacheExists looks up.
                     NewCacheItem.CacheItemID = Date.Now.Ticks
-                    NewCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16222)
-                    NewCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16222)
-                    NewCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16222)
+                    NewCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceContractAssignment_List)
+                    NewCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceContractAssignment_List)
+                    NewCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceContractAssignment_List)
 
                     Dim conn As New Connection
                     Dim cmd As SqlCommand

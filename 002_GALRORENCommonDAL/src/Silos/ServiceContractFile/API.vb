@@ -80,9 +80,9 @@ Namespace Silos.ServiceContractFile
                     foundCacheItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row cap all come from settings under key 19559. Save
                     ' uses 19560 and Delete uses 19558.
-                    foundCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19559)
-                    foundCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19559)
-                    foundCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(19559)
+                    foundCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceContractFile)
+                    foundCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceContractFile)
+                    foundCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceContractFile)
 
                     Dim openConnection As New Framework.Connection
                     Dim SQLCommand As SqlClient.SqlCommand
@@ -225,7 +225,7 @@ Namespace Silos.ServiceContractFile
                     SQLCommand = New SqlClient.SqlCommand With {
                         .Connection = openConnection.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19560),
+                        .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveServiceContractFile),
                         .CommandText = procResult.ProcName
                     }
                     SQLCommand.Parameters.AddRange(ParameterList.ToArray) 'if you don't to do this may cause you to not see a value come back even though it is in the collection
@@ -317,7 +317,7 @@ Namespace Silos.ServiceContractFile
                     Dim SQLCommand As New SqlClient.SqlCommand With {
                         .Connection = openConnection.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19558),
+                        .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteServiceContractFile),
                         .CommandText = procResult.ProcName
                     }
                     SQLCommand.Parameters.AddRange(ParameterList.ToArray)

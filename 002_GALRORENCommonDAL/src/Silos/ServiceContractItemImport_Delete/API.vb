@@ -71,7 +71,7 @@ Public Class API
         cmd.Connection = oConn.Conn
         cmd.CommandType = CommandType.StoredProcedure
         ' This timeout key matches the key saved to DBWebCacheExpiry below.
-        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19548)
+        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessServiceContractItemImport_Delete)
         cmd.CommandText = ProcResult.ProcName
 
         cmd.Parameters.AddRange(parameters.ToArray)

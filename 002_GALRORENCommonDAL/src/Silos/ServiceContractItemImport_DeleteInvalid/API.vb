@@ -80,7 +80,7 @@ Namespace Silos.ServiceContractItemImport_DeleteInvalid
                     SQLCommand.CommandType = CommandType.StoredProcedure
                     ' Timeout comes from settings key 19549, the same key recorded for non-web
                     ' callers below.
-                    SQLCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19549)
+                    SQLCommand.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessServiceContractItemImport_DeleteInvalid)
                     SQLCommand.CommandText = procResult.ProcName
                     SQLCommand.Parameters.AddRange(ParameterList.ToArray)
 

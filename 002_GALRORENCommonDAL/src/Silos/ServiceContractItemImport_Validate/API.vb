@@ -69,7 +69,7 @@ Public Class API
 
         cmd.Connection = oConn.Conn
         cmd.CommandType = CommandType.StoredProcedure
-        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19550)
+        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessServiceContractItemImport_Validate)
         cmd.CommandText = ProcResult.ProcName
 
         cmd.Parameters.AddRange(parameters.ToArray)

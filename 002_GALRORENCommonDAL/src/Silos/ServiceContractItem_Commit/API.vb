@@ -73,7 +73,7 @@ Public Class API
         cmd.Connection = oConn.Conn
         cmd.CommandType = CommandType.StoredProcedure
         ' This timeout key matches the key saved to DBWebCacheExpiry below.
-        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20339)
+        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessServiceContractItem_Commit)
         cmd.CommandText = ProcResult.ProcName
 
         cmd.Parameters.AddRange(parameters.ToArray)

@@ -78,9 +78,9 @@ Partial Public Class API
         'Cache not found - so first time, so get the data...
         resultItem.CacheItemID = DateTime.Now.Ticks
         ' Timeout, expiry and row limit share one key, so they are configured together.
-        resultItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19545)
-        resultItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19545)
-        resultItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(19545)
+        resultItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceContractItem_InvalidImport)
+        resultItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceContractItem_InvalidImport)
+        resultItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceContractItem_InvalidImport)
 
         Dim oConn As New Connection
         Dim cmd As SqlCommand

@@ -105,9 +105,9 @@ Namespace Silos.ServiceContractItem_List
 					cacheItemToLoad.CacheItemID = DateTime.Now.Ticks()
 					' Timeout, expiry and row cap come from data layer settings keyed by this
 					' number, and they are read again on every load.
-					cacheItemToLoad.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19552)
-					cacheItemToLoad.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19552)
-					cacheItemToLoad.MaxRows = APSV.DataLayer.GetMaxRows(19552)
+					cacheItemToLoad.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceContractItem_List)
+					cacheItemToLoad.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceContractItem_List)
+					cacheItemToLoad.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceContractItem_List)
 
 					' Open a database connection
 					Dim dbConnection As Framework.Connection = New Connection

@@ -93,9 +93,9 @@ Namespace Silos.ServiceContractItem_ValidImport
 					cacheItemToLoad.CacheItemID = DateTime.Now.Ticks()
 					' Timeout, expiry and row cap come from data layer settings keyed by this
 					' number, and they are read again on every load.
-					cacheItemToLoad.QueryTimeout = APSV.DataLayer.GetQueryTimeout(19546)
-					cacheItemToLoad.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(19546)
-					cacheItemToLoad.MaxRows = APSV.DataLayer.GetMaxRows(19546)
+					cacheItemToLoad.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceContractItem_ValidImport)
+					cacheItemToLoad.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceContractItem_ValidImport)
+					cacheItemToLoad.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceContractItem_ValidImport)
 
 					' Open a database connection
 					Dim dbConnection As Framework.Connection = New Connection

@@ -73,9 +73,9 @@ Namespace Silos.ServiceContractModel
           ' Ticks become the id that CacheExists looks up.
           cacheEntry.CacheItemID = Date.Now.Ticks
           ' The same key 20015 selects the timeout, expiry and row limit for this read.
-          cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20015)
-          cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20015)
-          cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(20015)
+          cacheEntry.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceContractModel)
+          cacheEntry.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceContractModel)
+          cacheEntry.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceContractModel)
 
           'else - attempt to load from db
           Dim conn As New Framework.Connection
@@ -181,7 +181,7 @@ Namespace Silos.ServiceContractModel
         Dim timeStarted As Long = Date.Now.Ticks
         Try
           If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New System.Exception(conn.ConnectionError)
-          sqlComm = New SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20019), .CommandText = p.ProcName}
+          sqlComm = New SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveServiceContractModel), .CommandText = p.ProcName}
           sqlComm.Parameters.AddRange(params.ToArray())
           sqlComm.ExecuteNonQuery()
 
@@ -237,7 +237,7 @@ Namespace Silos.ServiceContractModel
         Dim timeStarted As Long = Date.Now.Ticks
         Try
           If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New System.Exception(conn.ConnectionError)
-          Dim sqlComm As New SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20011), .CommandText = p.ProcName}
+          Dim sqlComm As New SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteServiceContractModel), .CommandText = p.ProcName}
           sqlComm.Parameters.AddRange(params.ToArray())
           sqlComm.ExecuteNonQuery()
 

@@ -66,9 +66,9 @@ Public Class API
         ' The ID is the current clock ticks.
         cacheResult.CacheItemID = DateTime.Now.Ticks
         ' All three settings are read with the same key, 17725.
-        cacheResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17725)
-        cacheResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17725)
-        cacheResult.MaxRows = APSV.DataLayer.GetMaxRows(17725)
+        cacheResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceContract_BySalesOrderID)
+        cacheResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceContract_BySalesOrderID)
+        cacheResult.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceContract_BySalesOrderID)
         Dim oDBConnection As New DAL.Framework.Connection
         Dim cmd As Microsoft.Data.SqlClient.SqlCommand
         Dim da As New Microsoft.Data.SqlClient.SqlDataAdapter

@@ -77,7 +77,7 @@ Partial Public Class API
             sqlComm = New SqlCommand() With {
                 .Connection = conn.Conn,
                 .CommandType = CommandType.StoredProcedure,
-                .CommandTimeout = APSV.DataLayer.GetQueryTimeout(17836),
+                .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveServiceContract_CheckIn),
                 .CommandText = pr.ProcName
             }
 

@@ -68,7 +68,7 @@ Namespace Silos.ServiceContract_Confirm
                     'Add the parameters
                     sqlCmd.Connection = dbGateway.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
-                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16441)
+                    sqlCmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessServiceContract_Confirm)
                     sqlCmd.CommandText = procResult.ProcName
                     sqlCmd.Parameters.AddRange(Parameters.ToArray)
 

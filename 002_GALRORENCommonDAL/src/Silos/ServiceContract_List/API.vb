@@ -103,9 +103,9 @@ Namespace Silos.ServiceContract_List
 					'Add basic properties
 					resultItem.CacheItemID = Date.Now.Ticks
 					' Timeout, expiry and row cap are read fresh on every database fetch.
-					resultItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(16168)
-					resultItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(16168)
-					resultItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(16168)
+					resultItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceContract_List)
+					resultItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceContract_List)
+					resultItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceContract_List)
 
 					Dim datalayerConn As DAL.Framework.Connection = New DAL.Framework.Connection
 					Dim com As SqlCommand

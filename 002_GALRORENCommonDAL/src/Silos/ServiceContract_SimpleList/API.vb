@@ -104,9 +104,9 @@ Namespace Silos.ServiceContract_SimpleList
 
                     CI.CacheItemID = DateTime.Now.Ticks
                     ' The same key is used for the timeout, the expiry and the row cap.
-                    CI.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16197)
-                    CI.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16197)
-                    CI.MaxRows = APSV.DataLayer.GetMaxRows(16197)
+                    CI.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceContract_SimpleList)
+                    CI.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceContract_SimpleList)
+                    CI.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceContract_SimpleList)
 
                     Dim newConn As Connection = New Connection()
                     Dim cmd As SqlCommand

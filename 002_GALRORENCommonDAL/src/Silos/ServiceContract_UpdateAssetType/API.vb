@@ -67,7 +67,7 @@ Namespace Silos.ServiceContract_UpdateAssetType
                     command.Connection = conn.Conn
                     command.CommandType = CommandType.StoredProcedure
                     ' The same number is passed to DBWebCacheExpiry.Save below.
-                    command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20132)
+                    command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessServiceContract_UpdateAssetType)
                     command.CommandText = procResult.ProcName
                     command.Parameters.AddRange(params.ToArray)
 

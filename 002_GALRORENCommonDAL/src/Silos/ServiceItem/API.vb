@@ -82,9 +82,9 @@ Public Class API
         CacheItem.CacheItemID = DateTime.Now.Ticks
         ' One key drives the timeout, the cache lifetime and the row limit, so all three are
         ' configured together for this read.
-        CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16169)
-        CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16169)
-        CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(16169)
+        CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_GetServiceItem)
+        CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Enums.DBProcData.usp_GetServiceItem)
+        CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Enums.DBProcData.usp_GetServiceItem)
 
         With New Connection
           Dim cmd As SqlCommand
@@ -237,7 +237,7 @@ Public Class API
           cmd.Connection = .Conn
           cmd.CommandType = CommandType.StoredProcedure
           ' The same key is used for DBWebCacheExpiry below.
-          cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16188)
+          cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveServiceItem)
           cmd.CommandText = procResult.ProcName
           'add sql parameters to sql command object
           cmd.Parameters.AddRange(parms.ToArray)
@@ -311,7 +311,7 @@ Public Class API
           cmd = New SqlCommand
           cmd.Connection = .Conn
           cmd.CommandType = CommandType.StoredProcedure
-          cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16176)
+          cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteServiceItem)
           cmd.CommandText = procResult.ProcName
           'add sql parameters to sql command object
           cmd.Parameters.AddRange(parms.ToArray)

@@ -100,9 +100,9 @@ Public Class API
                 cacheItem.CacheItemID = Now.Ticks
                 ' Timeout, expiry and row cap are read from data layer settings under the same
                 ' procedure key.
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17079)' GetServiceItemFailureCategory
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17079)' GetServiceItemFailureCategory
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(17079)' GetServiceItemFailureCategory
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceItemFailureCategory)' GetServiceItemFailureCategory
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceItemFailureCategory)' GetServiceItemFailureCategory
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceItemFailureCategory)' GetServiceItemFailureCategory
                 ' Do the Application Code.
                 Dim conn As New Connection()
                 Dim comm As SqlClient.SqlCommand
@@ -204,7 +204,7 @@ Public Class API
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     Throw New Exception(conn.ConnectionError)
                 End If
-                comm = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(17082), .CommandText = procResult.ProcName}
+                comm = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveServiceItemFailureCategory), .CommandText = procResult.ProcName}
                 comm.Parameters.AddRange(sqlParams.ToArray())
                 comm.ExecuteNonQuery()
                 ' An empty returned id is treated as a failure and recorded by the general catch.
@@ -259,7 +259,7 @@ Public Class API
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     Throw New Exception(conn.ConnectionError)
                 End If
-                comm = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(17076), .CommandText = procResult.ProcName}
+                comm = New SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_DeleteServiceItemFailureCategory), .CommandText = procResult.ProcName}
                 comm.Parameters.AddRange(sqlParams.ToArray())
                 comm.ExecuteNonQuery()
                 ' Set cache tickler if this is a local function.

@@ -57,9 +57,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17080)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17080)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(17080)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceItemFailureCategory_List)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceItemFailureCategory_List)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceItemFailureCategory_List)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

@@ -57,9 +57,9 @@ Public Class API
 
             If retObj.MasterData Is Nothing Then
                 retObj.CacheItemID = Date.Now.Ticks
-                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16143)
-                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16143)
-                retObj.MaxRows = APSV.DataLayer.GetMaxRows(16143)
+                retObj.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceItemType)
+                retObj.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceItemType)
+                retObj.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceItemType)
 
                 Dim conn As New Framework.Connection
                 Dim comm As SqlCommand

@@ -73,7 +73,7 @@ Namespace Silos.ServiceItem_Copy
 					cmd.Connection = conn.Conn
 					cmd.CommandType = CommandType.StoredProcedure
 					' The same 16278 key is used for the web cache expiry saved after the call.
-					cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16278)
+					cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessServiceItem_Copy)
 					cmd.CommandText = pr.ProcName
 					cmd.Parameters.AddRange(SQLParameters.ToArray)
 

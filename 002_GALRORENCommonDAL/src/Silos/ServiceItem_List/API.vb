@@ -81,10 +81,10 @@ Namespace Silos.ServiceItem_List
 				' No cached match; item is still the new one built above.
 				If item.MasterData Is Nothing Then
 					item.CacheItemID = Date.Now.Ticks
-					item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16170)
+					item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceItem_List)
 					' All three limits come from the same 16170 key.
-					item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16170)
-					item.MaxRows = APSV.DataLayer.GetMaxRows(16170)
+					item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceItem_List)
+					item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceItem_List)
 
 					Dim conn As New Connection
 					Dim cmd As SqlCommand

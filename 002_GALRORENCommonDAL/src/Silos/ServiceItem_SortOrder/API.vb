@@ -50,7 +50,7 @@ Public Class API
                 ' A failed open is thrown here so the catch below records it in procRes rather
                 ' than passing it to the caller.
                 If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(conn.ConnectionError)
-                command = New SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(18720), .CommandText = procRes.ProcName}
+                command = New SqlCommand With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveServiceItem_SortOrder), .CommandText = procRes.ProcName}
                 command.Parameters.AddRange(sqlParameters.ToArray)
                 command.ExecuteNonQuery()
                 ' A null output is treated as a failed save and recorded through the general
@@ -95,7 +95,7 @@ Public Class API
                 If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) = False Then Throw New Exception(conn.ConnectionError)
                 command.Connection = conn.Conn
                 command.CommandType = CommandType.StoredProcedure
-                command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16303)
+                command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessServiceItem_SortOrder)
                 command.CommandText = procRes.ProcName
                 command.Parameters.AddRange(sqlParameters.ToArray)
                 ' Collects informational messages the server raises while the procedure runs. They

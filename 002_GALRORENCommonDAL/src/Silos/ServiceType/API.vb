@@ -55,9 +55,9 @@ Public Class API
             ' queried.
             If cacheItemObject.MasterData Is Nothing Then
                 cacheItemObject.CacheItemID = DateTime.Now.Ticks
-                cacheItemObject.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16144)
-                cacheItemObject.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16144)
-                cacheItemObject.MaxRows = APSV.DataLayer.GetMaxRows(16144)
+                cacheItemObject.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceType)
+                cacheItemObject.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceType)
+                cacheItemObject.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceType)
                 Dim conn As New Connection
                 Dim command As SqlCommand
                 Dim da As New SqlDataAdapter

@@ -56,9 +56,9 @@ Namespace Silos.ServiceType_All
         If result.MasterData Is Nothing Then
           ' Current ticks serve as the id that CacheExists looks up.
           result.CacheItemID = DateTime.Now.Ticks
-          result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18419)
-          result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18419)
-          result.MaxRows = APSV.DataLayer.GetMaxRows(18419)
+          result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetServiceType_All)
+          result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetServiceType_All)
+          result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetServiceType_All)
 
           Dim conn As New Connection
           Dim cmd As SqlCommand

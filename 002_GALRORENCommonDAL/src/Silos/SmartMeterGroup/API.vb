@@ -52,9 +52,9 @@ Public Class API
         cache.CacheItemID = Date.Now.Ticks
         ' The same lookup key drives the timeout, the expiry and the row limit, so keep the three
         ' calls in step.
-        cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21536)
-        cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21536)
-        cache.MaxRows = APSV.DataLayer.GetMaxRows(21536)
+        cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetSmartMeterGroup)
+        cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetSmartMeterGroup)
+        cache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetSmartMeterGroup)
 
         'connect to the database, execute the proc and fill the DataTable
         Dim conn As New Connection

@@ -68,7 +68,7 @@ Namespace Silos.StockLocation
                     Dim _Command As New SqlCommand With {
                         .Connection = _Connection.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(16177),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_DeleteStockLocation),
                         .CommandText = _ProcResult.ProcName}
 
                     _Command.Parameters.AddRange(_Parameters.ToArray)

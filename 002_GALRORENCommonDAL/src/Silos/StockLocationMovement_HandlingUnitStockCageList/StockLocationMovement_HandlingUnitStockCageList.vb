@@ -79,9 +79,9 @@ Public Class API
 
         result.CacheItemID = DateTime.Now.Ticks
 
-        result.QueryTimeout() = APSV.DataLayer.GetQueryTimeout(20471)
-        result.CacheExpiryMins() = APSV.DataLayer.GetCacheExpiryMins(20471)
-        result.MaxRows() = APSV.DataLayer.GetMaxRows(20471)
+        result.QueryTimeout() = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocationMovement_HandlingUnitStockCageList)
+        result.CacheExpiryMins() = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocationMovement_HandlingUnitStockCageList)
+        result.MaxRows() = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocationMovement_HandlingUnitStockCageList)
 
         Dim DBConnHelper As New Connection
         Dim Command As SqlClient.SqlCommand

@@ -110,9 +110,9 @@ Public Class API
 				'these parameters set when cache is set
 				returnData.CacheItemID = Date.Now.Ticks
 				' The same key 22111 goes to all three settings lookups; keep them in step.
-				returnData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22111)
-				returnData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22111)
-				returnData.MaxRows = APSV.DataLayer.GetMaxRows(22111)
+				returnData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocationMovement_ItemStockLocationList)
+				returnData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocationMovement_ItemStockLocationList)
+				returnData.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocationMovement_ItemStockLocationList)
 				'-----------------------------------------------------------------------------
 
 				Dim conn As New Connection

@@ -165,9 +165,9 @@ Public Class API
 				'these parameters set when cache is set
 				returnData.CacheItemID = Date.Now.Ticks
 				' The same key 20804 goes to all three settings lookups; keep them in step.
-				returnData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20804)
-				returnData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20804)
-				returnData.MaxRows = APSV.DataLayer.GetMaxRows(20804)
+				returnData.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocationMovement_List)
+				returnData.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocationMovement_List)
+				returnData.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocationMovement_List)
 				'-----------------------------------------------------------------------------
 
 				Dim conn As New Connection

@@ -88,9 +88,9 @@ Public Class API
 				cachedItem.CacheItemID = DateTime.Now.Ticks
 				' Timeout, expiry and row cap are all read with the same key, so changing one
 				' means changing the others.
-				cachedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22112)
-				cachedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22112)
-				cachedItem.MaxRows = APSV.DataLayer.GetMaxRows(22112)
+				cachedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocationMovement_PickListList)
+				cachedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocationMovement_PickListList)
+				cachedItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocationMovement_PickListList)
 
 				Dim dbConn As New Framework.Connection
 				Dim cmd As SqlCommand

@@ -95,9 +95,9 @@ Public Class API
 				cachedItem.CacheItemID = DateTime.Now.Ticks
 				' Timeout, expiry and row cap are all read with the same key, which differs from
 				' the pick-list one.
-				cachedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22110)
-				cachedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22110)
-				cachedItem.MaxRows = APSV.DataLayer.GetMaxRows(22110)
+				cachedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocationMovement_ReportList)
+				cachedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocationMovement_ReportList)
+				cachedItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocationMovement_ReportList)
 
 				Dim dbConn As New Framework.Connection
 				Dim cmd As SqlCommand

@@ -121,15 +121,15 @@ Public Class API
                 ' specify the maximum execution time of the query
                 ' this value has been obtained from database.xml for the database being used
                 ' can override with hardcoded value
-                c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20808)
+                c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocationMovement_StocktakeList)
 
                 ' specify the cache length for the item in minutes
                 ' this value has been obtained from database.xml for the database being used
-                c.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20808)
+                c.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocationMovement_StocktakeList)
 
                 ' set the maximum number of rows that can be returned
                 ' this value has been obtained from database.xml for the database being used
-                c.MaxRows = APSV.DataLayer.GetMaxRows(20808)
+                c.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocationMovement_StocktakeList)
 
                 Dim oConn As New Framework.Connection
                 Dim oComm As SqlCommand

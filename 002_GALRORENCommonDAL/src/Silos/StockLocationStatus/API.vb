@@ -119,15 +119,15 @@ Public Class API
                 ' specify the maximum execution time of the query
                 ' this value has been obtained from database.xml for the database being used
                 ' can override with hardcoded value
-                c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20763)
+                c.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocationStatus)
 
                 ' specify the cache length for the item in minutes
                 ' this value has been obtained from database.xml for the database being used
-                c.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20763)
+                c.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocationStatus)
 
                 ' set the maximum number of rows that can be returned
                 ' this value has been obtained from database.xml for the database being used
-                c.MaxRows = APSV.DataLayer.GetMaxRows(20763)
+                c.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocationStatus)
 
                 Dim oConn As New Framework.Connection
                 Dim oComm As SqlCommand

@@ -66,9 +66,9 @@ Namespace Silos.StockLocationType_SimpleList
                     ' Load time in ticks becomes the ID that CacheExists matches.
                     _CacheItem.CacheItemID = Date.Now.Ticks
                     ' The same key 20745 is used for the timeout, the expiry and the row limit.
-                    _CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20745)
-                    _CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20745)
-                    _CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20745)
+                    _CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocationType_SimpleList)
+                    _CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocationType_SimpleList)
+                    _CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocationType_SimpleList)
 
                     Dim _Connection As New Connection
                     Dim _Command As SqlCommand

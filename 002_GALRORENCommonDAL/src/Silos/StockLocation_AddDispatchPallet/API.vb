@@ -101,7 +101,7 @@ Public Class API
 
                 cmd.Connection = conn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20621)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessStockLocation_AddDispatchPallet)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
 

@@ -86,7 +86,7 @@ Namespace Silos.StockLocation_AddStockCage
                     End If
                     dbCommand.Connection = dbConnection.Conn
                     dbCommand.CommandType = CommandType.StoredProcedure
-                    dbCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20467)
+                    dbCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStockLocation_AddStockCage)
                     dbCommand.CommandText = result.ProcName
                     dbCommand.Parameters.AddRange(parameters.ToArray)
                     AddHandler dbCommand.Connection.InfoMessage, AddressOf Proc_InfoMessage

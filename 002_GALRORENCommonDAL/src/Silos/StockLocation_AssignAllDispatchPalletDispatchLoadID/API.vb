@@ -47,7 +47,7 @@ Public Class API
 
           cmd.Connection = conn.Conn
           cmd.CommandType = System.Data.CommandType.StoredProcedure
-          cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20681)
+          cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessStockLocation_AssignAllDispatchPalletDispatchLoadID)
 
           cmd.CommandText = Result.ProcName
           cmd.Parameters.AddRange(params.ToArray())

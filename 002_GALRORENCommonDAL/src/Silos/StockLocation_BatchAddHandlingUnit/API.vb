@@ -86,7 +86,7 @@ Namespace Silos.StockLocation_BatchAddHandlingUnit
                     If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                         command.Connection = conn.Conn
                         command.CommandType = CommandType.StoredProcedure
-                        command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20229)
+                        command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessStockLocation_BatchAddHandlingUnit)
                         command.CommandText = result.ProcName
                         command.Parameters.AddRange(parameters.ToArray)
 

@@ -117,9 +117,9 @@ Public Class API
 
                 ' Ticks give the id, for example one second apart means ids 10,000,000 apart.
                 cache.CacheItemID = Date.Now.Ticks
-                cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22101)
-                cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22101)
-                cache.MaxRows = APSV.DataLayer.GetMaxRows(22101)
+                cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_CheckInArea)
+                cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_CheckInArea)
+                cache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_CheckInArea)
 
                 Dim conn As Connection = New Connection()
                 Dim cmd As SqlCommand

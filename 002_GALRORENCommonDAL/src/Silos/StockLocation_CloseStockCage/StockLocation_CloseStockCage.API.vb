@@ -77,7 +77,7 @@ Public Class API
 
 					cmd.Connection = conn.Conn
 					cmd.CommandType = CommandType.StoredProcedure
-					cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20483)
+					cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStockLocation_CloseStockCage)
 					cmd.CommandText = procResult.ProcName
 
 					cmd.Parameters.AddRange(params.ToArray)

@@ -69,7 +69,7 @@ Public Class API
 
                 SQLCommand.Connection = DALConnection.Conn
                 SQLCommand.CommandType = CommandType.StoredProcedure
-                SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20623)
+                SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStockLocation_CompleteDispatchLayer)
                 SQLCommand.CommandText = procResult.ProcName
                 SQLCommand.Parameters.AddRange(parameters.ToArray)
 

@@ -92,7 +92,7 @@ Namespace Silos.StockLocation_CompleteDispatchPallet
                     'Run SP
                     Cmd.Connection = Conn.Conn
                     Cmd.CommandType = CommandType.StoredProcedure
-                    Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20624) 'Check AppSetting table for an applicable timeout override
+                    Cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessStockLocation_CompleteDispatchPallet) 'Check AppSetting table for an applicable timeout override
                     Cmd.CommandText = pResult.ProcName
                     Cmd.Parameters.AddRange(pList.ToArray)
 

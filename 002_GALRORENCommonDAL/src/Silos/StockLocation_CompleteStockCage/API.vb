@@ -63,7 +63,7 @@ Public Class API
 				If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
 				cmd.Connection = conn.Conn
 				cmd.CommandType = CommandType.StoredProcedure
-				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20482)
+				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessStockLocation_CompleteStockCage)
 				cmd.CommandText = result.ProcName
 				cmd.Parameters.AddRange(prms.ToArray)
 

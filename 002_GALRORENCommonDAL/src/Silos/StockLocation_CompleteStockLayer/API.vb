@@ -71,7 +71,7 @@ Namespace Silos.StockLocation_CompleteStockLayer
                     command.Connection = conn.Conn
                     command.CommandType = Data.CommandType.StoredProcedure
                     ' The same ID is used for the cache expiry save below.
-                    command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17881)
+                    command.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessStockLocation_CompleteStockLayer)
                     command.CommandText = result.ProcName
                     command.Parameters.AddRange(procParameters.ToArray)
 

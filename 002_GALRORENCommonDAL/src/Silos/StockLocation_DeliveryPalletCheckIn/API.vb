@@ -115,9 +115,9 @@ Namespace Silos.StockLocation_DeliveryPalletCheckIn
                     CacheItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, cache lifetime and row limit are all looked up under the same key
                     ' the fetch uses.
-                    CacheItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17890)
-                    CacheItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(17890)
-                    CacheItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(17890)
+                    CacheItem.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetStockLocation_DeliveryPalletCheckIn)
+                    CacheItem.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetStockLocation_DeliveryPalletCheckIn)
+                    CacheItem.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetStockLocation_DeliveryPalletCheckIn)
 
                     Dim conn As New Framework.Connection()
                     Dim cmd As Microsoft.Data.SqlClient.SqlCommand
@@ -233,7 +233,7 @@ Namespace Silos.StockLocation_DeliveryPalletCheckIn
 
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17894)
+                    cmd.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_ProcessStockLocation_DeliveryPalletCheckIn)
                     cmd.CommandText = ProcCacheItem.ProcName
                     cmd.Parameters.AddRange(DBParams.ToArray())
                     ' The handler is attached before execution so that server messages raised

@@ -91,11 +91,11 @@ Namespace Silos.StockLocation_DeliveryPalletLabel
                 If MatchItem.MasterData Is Nothing Then
 
                     MatchItem.CacheItemID = Date.Now.Ticks
-                    MatchItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22155)
-                    MatchItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22155)
+                    MatchItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_DeliveryPalletLabel)
+                    MatchItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_DeliveryPalletLabel)
                     ' MaxRows is nullable. If it is Nothing, the comparison below evaluates to
                     ' Nothing and no truncation happens.
-                    MatchItem.MaxRows = APSV.DataLayer.GetMaxRows(22155)
+                    MatchItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_DeliveryPalletLabel)
 
                     Dim DRGV2Connection As New Connection
                     Dim StockLocation_DeliveryPalletLabelAdapter As New SqlDataAdapter

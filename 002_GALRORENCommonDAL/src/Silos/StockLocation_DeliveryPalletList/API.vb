@@ -101,11 +101,11 @@ Namespace Silos.StockLocation_DeliveryPalletList
                 If MatchItem.MasterData Is Nothing Then
 
                     MatchItem.CacheItemID = Date.Now.Ticks
-                    MatchItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17891)
-                    MatchItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17891)
+                    MatchItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_DeliveryPalletList)
+                    MatchItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_DeliveryPalletList)
                     ' MaxRows is nullable. If it is Nothing, the comparison below evaluates to
                     ' Nothing and no truncation happens.
-                    MatchItem.MaxRows = APSV.DataLayer.GetMaxRows(17891)
+                    MatchItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_DeliveryPalletList)
 
                     Dim DRGV2Connection As New Connection
                     Dim StockLocation_DeliveryPalletListAdapter As New SqlDataAdapter

@@ -94,7 +94,7 @@ Public Class API
 
           dCmd.Connection = cn.Conn
           dCmd.CommandType = CommandType.StoredProcedure
-          dCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20239)
+          dCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStockLocation_DeliveryPalletParentStockLocationID)
           dCmd.CommandText = cp.ProcName
           dCmd.Parameters.AddRange(cpx.ToArray)
 

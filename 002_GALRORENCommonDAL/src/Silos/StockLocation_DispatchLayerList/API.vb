@@ -78,9 +78,9 @@ Namespace Silos.StockLocation_DispatchLayerList
 
           ' Setup query
           resultItem.CacheItemID = Date.Now.Ticks
-          resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20626) : 'So that we are not constantly making this call
-          resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20626)
-          resultItem.MaxRows = APSV.DataLayer.GetMaxRows(20626)
+          resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchLayerList) : 'So that we are not constantly making this call
+          resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchLayerList)
+          resultItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchLayerList)
 
           Dim cn As New Connection
           Dim command As SqlCommand

@@ -87,9 +87,9 @@ Namespace Silos.StockLocation_DispatchLayerSimpleList
 
           ' Setup query
           resultItem.CacheItemID = Date.Now.Ticks
-          resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20632) : 'So that we are not constantly making this call
-          resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20632)
-          resultItem.MaxRows = APSV.DataLayer.GetMaxRows(20632)
+          resultItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchLayerSimpleList) : 'So that we are not constantly making this call
+          resultItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchLayerSimpleList)
+          resultItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchLayerSimpleList)
 
           Dim cn As New Connection
           Dim command As SqlCommand

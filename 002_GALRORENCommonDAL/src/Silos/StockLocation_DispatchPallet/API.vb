@@ -66,9 +66,9 @@ Namespace Silos.StockLocation_DispatchPallet
 
           'set the filters and order for the cache item
           Result.CacheItemID = Date.Now.Ticks
-          Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20619)
-          Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20619)
-          Result.MaxRows = APSV.DataLayer.GetMaxRows(20619)
+          Result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPallet)
+          Result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPallet)
+          Result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPallet)
 
           'call the proc
           Dim dbConn As New Connection, SQLCmd As SqlCommand, dba As New SqlDataAdapter, MasterDT As New DataTable
@@ -155,7 +155,7 @@ Namespace Silos.StockLocation_DispatchPallet
           SQLCmd = New SqlCommand With {
             .Connection = dbConn.Conn,
             .CommandType = CommandType.StoredProcedure,
-            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20625),
+            .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveStockLocation_DispatchPallet),
             .CommandText = Result.ProcName
           }
           SQLCmd.Parameters.AddRange(SQLParameters.ToArray)

@@ -91,9 +91,9 @@ Namespace Silos.StockLocation_DispatchPalletIsCompleteOrClosedList
           'Set a Unique Number for this Cache Item
           ciCache.CacheItemID = Date.Now.Ticks
           ' The same key is passed for all three settings.
-          ciCache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20676)
-          ciCache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20676)
-          ciCache.MaxRows = APSV.DataLayer.GetMaxRows(20676)
+          ciCache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPalletIsCompleteOrClosedList)
+          ciCache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPalletIsCompleteOrClosedList)
+          ciCache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPalletIsCompleteOrClosedList)
 
           'No cache found so create one!
           Dim conAPI As New Connection

@@ -103,9 +103,9 @@ Public Function [Get](Optional StockLocationID As Integer? = Nothing, Optional W
 			ci.CacheItemID = DateTime.Now.Ticks
 			' Timeout, expiry and row cap all use the same key, so they stay consistent for this
 			' procedure.
-			ci.QueryTimeout	= APSV.DataLayer.GetQueryTimeout(22154)
-			ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22154)
-			ci.MaxRows = APSV.DataLayer.GetMaxRows(22154)
+			ci.QueryTimeout	= APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPalletLabel)
+			ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPalletLabel)
+			ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPalletLabel)
 	
 			' populate temp variables
 			Dim conn				As New Framework.Connection

@@ -103,9 +103,9 @@ Public Class API
 			' populate tracking properties
 			ci.CacheItemID = DateTime.Now.Ticks
 			' All three settings use one key, so they stay consistent for this procedure.
-			ci.QueryTimeout	= APSV.DataLayer.GetQueryTimeout(20620)
-			ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20620)
-			ci.MaxRows = APSV.DataLayer.GetMaxRows(20620)
+			ci.QueryTimeout	= APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPalletList)
+			ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPalletList)
+			ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_DispatchPalletList)
 	
 			' populate temp variables
 			Dim conn				As New Framework.Connection

@@ -110,7 +110,7 @@ Namespace Silos.StockLocation_DispatchPalletParentStockLocationID
 
                         _command.Connection = _connection.Conn
                         _command.CommandType = CommandType.StoredProcedure
-                        _command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20627)
+                        _command.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStockLocation_DispatchPalletParentStockLocationID)
                         _command.CommandText = result.ProcName
                         _command.Parameters.AddRange(oParamList.ToArray)
 

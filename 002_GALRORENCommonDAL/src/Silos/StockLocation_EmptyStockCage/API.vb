@@ -97,7 +97,7 @@ Partial Public Class API
                 _Command.CommandType = CommandType.StoredProcedure
 
                 'Set the command timeout
-                _Command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20695)
+                _Command.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStockLocation_EmptyStockCage)
 
                 'Assign the stored procedure name to the command object
                 _Command.CommandText = _ProcResult.ProcName

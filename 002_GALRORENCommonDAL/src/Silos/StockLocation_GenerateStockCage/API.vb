@@ -140,7 +140,7 @@ Namespace Silos.StockLocation_GenerateStockCage
 
 					oraCommand.Connection = oconn.Conn
 					oraCommand.CommandType = CommandType.StoredProcedure
-					oraCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20473)
+					oraCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessStockLocation_GenerateStockCage)
 					oraCommand.CommandText = retVal.ProcName
 					oraCommand.Parameters.AddRange(ls_params.ToArray)
 

@@ -81,9 +81,9 @@ Namespace Silos.StockLocation_HandlingUnit
 				If result.MasterData Is Nothing Then
 					' Ticks give the entry its ID, which CacheExists looks up.
 					result.CacheItemID = DateTime.Now.Ticks
-					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20227)
-					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20227)
-					result.MaxRows = APSV.DataLayer.GetMaxRows(20227)
+					result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_HandlingUnit)
+					result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_HandlingUnit)
+					result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_HandlingUnit)
 					Dim proc As New Connection
 					Dim sqlCommand As SqlClient.SqlCommand
 					Dim dataAdapter As New SqlClient.SqlDataAdapter
@@ -169,7 +169,7 @@ Namespace Silos.StockLocation_HandlingUnit
 					If proc.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 						sqlCommand = New SqlClient.SqlCommand With {.Connection = proc.Conn,
 									.CommandType = CommandType.StoredProcedure,
-									.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20234),
+									.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveStockLocation_HandlingUnit),
 									.CommandText = result.ProcName}
 						sqlCommand.Parameters.AddRange(SqlParams.ToArray)
 						sqlCommand.ExecuteNonQuery()

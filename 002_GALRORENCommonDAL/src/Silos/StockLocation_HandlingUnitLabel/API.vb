@@ -79,9 +79,9 @@ Namespace Silos.StockLocation_HandlingUnitLabel
                     result.CacheItemID = Date.Now.Ticks
                     ' The same setting key supplies the timeout, expiry and row limit for this
                     ' procedure.
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22157)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22157)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(22157)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_HandlingUnitLabel)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_HandlingUnitLabel)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_HandlingUnitLabel)
                     Dim conn As New Connection
                     Dim cmd As SqlClient.SqlCommand
                     Dim da As New SqlClient.SqlDataAdapter

@@ -86,9 +86,9 @@ Namespace Silos.StockLocation_HandlingUnitList
                     result.CacheItemID = Date.Now.Ticks
                     ' The same setting key supplies the timeout, expiry and row limit for this
                     ' procedure.
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20225)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20225)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(20225)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_HandlingUnitList)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_HandlingUnitList)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_HandlingUnitList)
                     Dim conn As New Connection
                     Dim cmd As SqlClient.SqlCommand
                     Dim da As New SqlClient.SqlDataAdapter

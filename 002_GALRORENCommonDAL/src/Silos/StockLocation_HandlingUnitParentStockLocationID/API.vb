@@ -104,7 +104,7 @@ Public Class API
         cmd.CommandType = Data.CommandType.StoredProcedure
 
         'set timeout value
-        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20240)
+        cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStockLocation_HandlingUnitParentStockLocationID)
 
         'Pass along the name of the procedure to execute
         cmd.CommandText = procResult.ProcName

@@ -99,9 +99,9 @@ Public Class API
                 '   Data not yet loaded...
                 '   Execute datalayer
                 GetOperation.CacheItemID = Date.Now.Ticks
-                GetOperation.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20746)
-                GetOperation.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20746)
-                GetOperation.MaxRows = APSV.DataLayer.GetMaxRows(20746)
+                GetOperation.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_ItemList)
+                GetOperation.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_ItemList)
+                GetOperation.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_ItemList)
                 Dim con As New Connection
                 Dim cmd As SqlCommand
                 Dim da As New SqlDataAdapter

@@ -88,9 +88,9 @@ Namespace Silos.StockLocation_ItemReportList
                 If myCacheItem.MasterData Is Nothing Then
 
                     myCacheItem.CacheItemID = Date.Now.Ticks
-                    myCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20768)
-                    myCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20768)
-                    myCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20768)
+                    myCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_ItemReportList)
+                    myCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_ItemReportList)
+                    myCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_ItemReportList)
 
                     Dim cn As New Connection
                     Dim cm As SqlCommand

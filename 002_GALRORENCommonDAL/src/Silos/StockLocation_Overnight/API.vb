@@ -74,7 +74,7 @@ Namespace Silos.StockLocation_Overnight
                         .CommandType = CommandType.StoredProcedure
                         ' The override wins when it has a value; otherwise the endpoint's
                         ' configured timeout applies.
-                        .CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(21852))
+                        .CommandTimeout = If(OverrideQueryTimeout, APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessStockLocation_Overnight))
                         .CommandText = myProcResult.ProcName
                         .Parameters.AddRange(myParams.ToArray)
                     End With

@@ -95,9 +95,9 @@ Public Class API
           If (_Cacheitem.MasterData Is Nothing) Then
 
             _Cacheitem.CacheItemID = DateTime.Now.Ticks
-            _Cacheitem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16194)
-            _Cacheitem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16194)
-            _Cacheitem.MaxRows = APSV.DataLayer.GetMaxRows(16194)
+            _Cacheitem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_SimpleList)
+            _Cacheitem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_SimpleList)
+            _Cacheitem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_SimpleList)
 
             Dim TmpConn As New Connection
             Dim TmpCmd As SqlCommand

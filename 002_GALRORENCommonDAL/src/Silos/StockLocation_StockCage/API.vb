@@ -74,9 +74,9 @@ Namespace Silos.StockLocation_StockCage
 				If ci.MasterData Is Nothing Then
 					' The tick count becomes the ID that CacheExists looks up.
 					ci.CacheItemID = Date.Now.Ticks
-					ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17887)
-					ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17887)
-					ci.MaxRows = APSV.DataLayer.GetMaxRows(17887)
+					ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockCage)
+					ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockCage)
+					ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockCage)
 
 					Using objConnection As New Connection, objDataAdapter As New SqlDataAdapter
 						Dim objcommand As SqlCommand
@@ -196,7 +196,7 @@ ByVal IsActive As Boolean, ByVal LayerCount As Integer?, ByVal StockLocationID A
 						objcommand = New SqlCommand With {
 										.Connection = objConnection.Conn,
 										.CommandType = CommandType.StoredProcedure,
-										.CommandTimeout = APSV.DataLayer.GetQueryTimeout(17895),
+										.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveStockLocation_StockCage),
 										.CommandText = result.ProcName}
 
 						objcommand.Parameters.AddRange(SqlParams.ToArray)

@@ -72,9 +72,9 @@ Public Class API
 
             ' Ticks are 100-nanosecond units. This value is what CacheExists looks up.
             _Cacheitem.CacheItemID = DateTime.Now.Ticks
-            _Cacheitem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20235)
-            _Cacheitem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20235)
-            _Cacheitem.MaxRows = APSV.DataLayer.GetMaxRows(20235)
+            _Cacheitem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageByHandlingUnitList)
+            _Cacheitem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageByHandlingUnitList)
+            _Cacheitem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageByHandlingUnitList)
 
             Dim TmpConn As New Connection
             Dim TmpCmd As SqlCommand

@@ -97,9 +97,9 @@ Public Class API
                 ' These ticks become the id that CacheExists looks up.
                 cacheQueryObj.CacheItemID = Date.Now.Ticks
                 ' All three settings lookups use the same key, so change them together.
-                cacheQueryObj.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17835)
-                cacheQueryObj.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(17835)
-                cacheQueryObj.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(17835)
+                cacheQueryObj.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageCount)
+                cacheQueryObj.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageCount)
+                cacheQueryObj.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageCount)
                 Dim dbConnection As New GALROREN.Common.DAL.Framework.Connection
                 Dim SQLcmd As Microsoft.Data.SqlClient.SqlCommand
                 Dim adapter As New Microsoft.Data.SqlClient.SqlDataAdapter

@@ -89,9 +89,9 @@ Public Class API
 
                 CacheItem.CacheItemID = DateTime.Now.Ticks
                 ' All three settings are read with the same key.
-                CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22156)
-                CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22156)
-                CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22156)
+                CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageLabel)
+                CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageLabel)
+                CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageLabel)
 
                 Dim Connection As New Connection 'open a new connection
                 Dim SQLCommand As SqlCommand

@@ -123,9 +123,9 @@ Public Class API
 
                 CacheItem.CacheItemID = DateTime.Now.Ticks
                 ' All three settings are read with the same key.
-                CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17730)
-                CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17730)
-                CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(17730)
+                CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageList)
+                CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageList)
+                CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageList)
 
                 Dim Connection As New Connection 'open a new connection
                 Dim SQLCommand As SqlCommand

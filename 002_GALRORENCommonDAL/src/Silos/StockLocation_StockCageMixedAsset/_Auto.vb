@@ -60,7 +60,7 @@ Public Class API
         cmd.Connection = d.Conn
         cmd.CommandType = CommandType.StoredProcedure
         ' A timeout passed by the caller wins. Otherwise the value looked up for 21885 is used.
-        cmd.CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(21885))
+        cmd.CommandTimeout = If(OverrideQueryTimeout, Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStockLocation_StockCageMixedAsset))
         cmd.CommandText = procResult.ProcName
         cmd.Parameters.AddRange(p.ToArray)
 

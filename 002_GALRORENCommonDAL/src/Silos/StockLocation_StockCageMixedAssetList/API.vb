@@ -136,9 +136,9 @@ Namespace Silos.StockLocation_StockCageMixedAssetList
                     foundCacheItem.CacheItemID = Date.Now.Ticks
                     ' Timeout, expiry and row limit are read on each fetch, so a change to them
                     ' applies only to queries not already cached.
-                    foundCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(18860)
-                    foundCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(18860)
-                    foundCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(18860)
+                    foundCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageMixedAssetList)
+                    foundCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageMixedAssetList)
+                    foundCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageMixedAssetList)
 
                     Dim cnDal As New DAL.Framework.Connection
                     Dim cmDal As Microsoft.Data.SqlClient.SqlCommand

@@ -101,7 +101,7 @@ Public Class API
         cmd.CommandType = CommandType.StoredProcedure
         ' There is no timeout override here. 20241 is also the key passed to DBWebCacheExpiry.Save
         ' below.
-        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20241)
+        cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStockLocation_StockCageParentStockLocationID)
         cmd.CommandText = procResult.ProcName
         cmd.Parameters.AddRange(p.ToArray)
 

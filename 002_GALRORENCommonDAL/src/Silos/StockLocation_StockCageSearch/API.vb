@@ -87,9 +87,9 @@ Namespace Silos.StockLocation_StockCageSearch
                     ' Reaching here means no cached item matched. The current tick count becomes
                     ' the new item's ID.
                     item.CacheItemID = Date.Now.Ticks
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22485)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22485)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(22485)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageSearch)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageSearch)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageSearch)
 
                     Dim Conn As New Connection
                     Dim Cmd As SqlCommand

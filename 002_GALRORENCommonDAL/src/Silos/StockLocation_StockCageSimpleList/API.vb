@@ -66,9 +66,9 @@ Namespace Silos.StockLocation_StockCageSimpleList
                 If item.MasterData Is Nothing Then
 
                     item.CacheItemID = Date.Now.Ticks
-                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20236)
-                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20236)
-                    item.MaxRows = APSV.DataLayer.GetMaxRows(20236)
+                    item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageSimpleList)
+                    item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageSimpleList)
+                    item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockCageSimpleList)
 
                     Dim Conn As New Connection
                     Dim Cmd As SqlCommand

@@ -63,9 +63,9 @@ Public Class API
             If requestedItem.MasterData Is Nothing Then
                 requestedItem.CacheItemID = DateTime.Now.Ticks
                 ' Timeout, expiry and row cap all come from the same settings key.
-                requestedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18691)
-                requestedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18691)
-                requestedItem.MaxRows = APSV.DataLayer.GetMaxRows(18691)
+                requestedItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockLayerSimpleList)
+                requestedItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockLayerSimpleList)
+                requestedItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockLayerSimpleList)
                 Dim connection As New Connection
                 Dim command As SqlCommand
                 Dim adapter As New SqlDataAdapter

@@ -45,7 +45,7 @@ Namespace Silos.StockLocation_StockLocation
 
 					If conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
 
-						sqlCommand = New Microsoft.Data.SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = Data.CommandType.StoredProcedure, .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(17896), .CommandText = result.ProcName}
+						sqlCommand = New Microsoft.Data.SqlClient.SqlCommand With {.Connection = conn.Conn, .CommandType = Data.CommandType.StoredProcedure, .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_SaveStockLocation_StockLocation), .CommandText = result.ProcName}
 						sqlCommand.Parameters.AddRange(pList.ToArray)
 						sqlCommand.ExecuteNonQuery()
 

@@ -80,9 +80,9 @@ Public Class API
             If response.MasterData Is Nothing Then
                 ' Ticks give the id, so two loads in the same tick would share one.
                 response.CacheItemID = Date.Now.Ticks
-                response.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17733)
-                response.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17733)
-                response.MaxRows = APSV.DataLayer.GetMaxRows(17733)
+                response.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockLocationList)
+                response.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockLocationList)
+                response.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockLocationList)
                 Dim GALRORENConn As New GALROREN.Common.DAL.Framework.Connection()
                 Dim GALRORENComm As SqlCommand
                 Dim GALRORENAdaptor As New SqlDataAdapter

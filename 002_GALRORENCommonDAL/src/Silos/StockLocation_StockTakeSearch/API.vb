@@ -91,9 +91,9 @@ Public Class API
       If cItm.MasterData Is Nothing Then
         ' Two misses in the same tick get the same id.
         cItm.CacheItemID = Date.Now.Ticks
-        cItm.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20798)
-        cItm.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20798)
-        cItm.MaxRows = APSV.DataLayer.GetMaxRows(20798)
+        cItm.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_StockTakeSearch)
+        cItm.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_StockTakeSearch)
+        cItm.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_StockTakeSearch)
         Dim conn As New Connection
         Dim cmd As SqlCommand
         Dim adp As New SqlDataAdapter

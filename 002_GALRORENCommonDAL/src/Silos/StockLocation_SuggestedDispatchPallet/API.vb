@@ -107,9 +107,9 @@ Public Class API
       ' Only items with MasterData set are ever cached, so Nothing here means no entry matched.
       If cItm.MasterData Is Nothing Then
         cItm.CacheItemID = Date.Now.Ticks
-        cItm.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20720)
-        cItm.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20720)
-        cItm.MaxRows = APSV.DataLayer.GetMaxRows(20720)
+        cItm.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_SuggestedDispatchPallet)
+        cItm.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_SuggestedDispatchPallet)
+        cItm.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_SuggestedDispatchPallet)
         Dim conn As New Connection
         Dim cmd As SqlCommand
         Dim adp As New SqlDataAdapter

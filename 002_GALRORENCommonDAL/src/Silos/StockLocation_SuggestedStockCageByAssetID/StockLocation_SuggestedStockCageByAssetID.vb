@@ -189,9 +189,9 @@ Public Class API
 				' Ticks are 100-nanosecond units, so two fills in the same tick get the same id.
 				' CacheExists then returns False for that id, because it needs exactly one match.
 				theCacheItem.CacheItemID = Date.Now.Ticks
-				theCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20721)
-				theCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20721)
-				theCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20721)
+				theCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_SuggestedStockCageByAssetID)
+				theCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_SuggestedStockCageByAssetID)
+				theCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_SuggestedStockCageByAssetID)
 
 				Dim theDatabase As New Framework.Connection
 				Dim theCommand As SqlCommand

@@ -169,9 +169,9 @@ Public Class API
 				theCacheItem.CacheItemID = Date.Now.Ticks
 				' The same key feeds the timeout, the expiry and the row cap, so all three
 				' settings stay in step for this query.
-				theCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20722)
-				theCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20722)
-				theCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20722)
+				theCacheItem.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_SuggestedStockCageCheckIn)
+				theCacheItem.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_SuggestedStockCageCheckIn)
+				theCacheItem.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_SuggestedStockCageCheckIn)
 
 				Dim theDatabase As New Framework.Connection
 				Dim theCommand As SqlCommand

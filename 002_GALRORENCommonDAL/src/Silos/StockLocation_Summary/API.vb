@@ -83,9 +83,9 @@ Namespace Silos.StockLocation_Summary
           With newCacheItem
             ' The ID comes from clock ticks, so it is unique only while no two items share a tick.
             .CacheItemID = DateTime.Now.Ticks
-            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(20744)
-            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20744)
-            .MaxRows = APSV.DataLayer.GetMaxRows(20744)
+            .QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_Summary)
+            .CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_Summary)
+            .MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_Summary)
           End With
 
           Dim conn As New Framework.Connection

@@ -55,9 +55,9 @@ Public Class API
 
 				' The same key, 20194, selects the timeout, the cache expiry and the row limit for
 				' this procedure.
-				item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20194)
-				item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20194)
-				item.MaxRows = APSV.DataLayer.GetMaxRows(20194)
+				item.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockLocation_Validate)
+				item.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockLocation_Validate)
+				item.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockLocation_Validate)
 				Dim dbConnection As New Connection
 				Dim SQLCommand As Microsoft.Data.SqlClient.SqlCommand
 				Dim SQLAdaptor As New Microsoft.Data.SqlClient.SqlDataAdapter

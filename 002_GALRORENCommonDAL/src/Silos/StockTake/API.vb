@@ -66,9 +66,9 @@ Namespace Silos.StockTake
         If cacheItm.MasterData Is Nothing Then
 
           cacheItm.CacheItemID = DateTime.Now.Ticks
-          cacheItm.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20772)
-          cacheItm.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20772)
-          cacheItm.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20772)
+          cacheItm.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockTake)
+          cacheItm.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockTake)
+          cacheItm.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockTake)
           Dim GALRORENConnection As New Framework.Connection
           Dim dbCommand As SqlCommand
           Dim sqlDA = New SqlDataAdapter
@@ -204,7 +204,7 @@ Namespace Silos.StockTake
           dbCommand = New SqlCommand With {
             .Connection = GALRORENConnection.Conn,
             .CommandType = CommandType.StoredProcedure,
-            .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20776),
+            .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveStockTake),
             .CommandText = procParams.ProcName
           }
 

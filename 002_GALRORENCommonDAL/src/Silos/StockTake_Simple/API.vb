@@ -116,9 +116,9 @@ Namespace Silos.StockTake_Simple
                 If ci.MasterData Is Nothing Then
 
                     ci.CacheItemID = Date.Now.Ticks
-                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20805)
-                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20805)
-                    ci.MaxRows = APSV.DataLayer.GetMaxRows(20805)
+                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStockTake_Simple)
+                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStockTake_Simple)
+                    ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStockTake_Simple)
 
                     'Fetch data from SQL
                     Dim conn As New Framework.Connection

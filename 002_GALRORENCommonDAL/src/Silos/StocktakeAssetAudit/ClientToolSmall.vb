@@ -71,9 +71,9 @@ Namespace Silos.StocktakeAssetAudit
                     d.CacheItemID = DateTime.Now.Ticks
                     ' The timeout, expiry and row limit are all read with the same key on every
                     ' fetch, so changed settings apply to the next query.
-                    d.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21345)
-                    d.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21345)
-                    d.MaxRows = APSV.DataLayer.GetMaxRows(21345)
+                    d.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeAssetAudit)
+                    d.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeAssetAudit)
+                    d.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeAssetAudit)
 
                     Dim cnn As New Framework.Connection()
                     Dim cmd As SqlClient.SqlCommand

@@ -61,7 +61,7 @@ Public Class API
 				End If
 				SQLCommand.Connection = dbConnection.Conn
 				SQLCommand.CommandType = CommandType.StoredProcedure
-				SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21341)
+				SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessStocktakeAssetAuditImport_Delete)
 				SQLCommand.CommandText = procResult.ProcName
 				SQLCommand.Parameters.AddRange(parameters.ToArray())
 

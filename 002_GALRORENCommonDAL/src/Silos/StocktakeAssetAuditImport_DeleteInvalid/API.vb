@@ -61,7 +61,7 @@ Public Class API
 				End If
 				SQLCommand.Connection = dbConnection.Conn
 				SQLCommand.CommandType = CommandType.StoredProcedure
-				SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21342)
+				SQLCommand.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessStocktakeAssetAuditImport_DeleteInvalid)
 				SQLCommand.CommandText = procResult.ProcName
 				SQLCommand.Parameters.AddRange(parameters.ToArray())
 

@@ -68,7 +68,7 @@ Namespace Silos.StocktakeAssetAudit_Commit
                     cmd.Connection = cnn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
                     ' The same key, 21340, is passed to DBWebCacheExpiry.Save below.
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21340)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStocktakeAssetAudit_Commit)
                     cmd.CommandText = r.ProcName
                     cmd.Parameters.AddRange(SQLParameters.ToArray)
 

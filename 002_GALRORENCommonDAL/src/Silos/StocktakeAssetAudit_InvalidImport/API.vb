@@ -64,9 +64,9 @@ Public Class API
       If governingItem.MasterData Is Nothing Then
         ' CacheExists finds items by this id.
         governingItem.CacheItemID = DateTime.Now.Ticks
-        governingItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21338)
-        governingItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21338)
-        governingItem.MaxRows = APSV.DataLayer.GetMaxRows(21338)
+        governingItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeAssetAudit_InvalidImport)
+        governingItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeAssetAudit_InvalidImport)
+        governingItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeAssetAudit_InvalidImport)
         Using sqlConnection As New Connection
           Dim sqlCommand As SqlCommand
           Dim sqlDataAdapter As New SqlDataAdapter

@@ -64,9 +64,9 @@ Public Class API
       If governingItem.MasterData Is Nothing Then
         ' CacheExists finds items by this id.
         governingItem.CacheItemID = DateTime.Now.Ticks
-        governingItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21339)
-        governingItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21339)
-        governingItem.MaxRows = APSV.DataLayer.GetMaxRows(21339)
+        governingItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeAssetAudit_ValidImport)
+        governingItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeAssetAudit_ValidImport)
+        governingItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeAssetAudit_ValidImport)
         Using sqlConnection As New Connection
           Dim sqlCommand As SqlCommand
           Dim sqlDataAdapter As New SqlDataAdapter

@@ -74,9 +74,9 @@ Namespace Silos.StocktakeAsset_FullList
                     ' clock value get the same ID.
                     currentCacheItem.CacheItemID = DateTime.Now.Ticks
                     ' The same key 20791 selects the timeout, expiry and row limit.
-                    currentCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20791)
-                    currentCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20791)
-                    currentCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20791)
+                    currentCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeAsset_FullList)
+                    currentCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeAsset_FullList)
+                    currentCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeAsset_FullList)
 
                     Dim currentConnection As New Connection
                     Dim currentSQLCommand As SqlClient.SqlCommand

@@ -98,9 +98,9 @@ Public Class API
                 newCacheItem.CacheItemID = Now.Ticks
                 ' All three settings use the same key, so this list's timeout, cache lifetime and
                 ' row cap come from one place. Each value is fixed on the item when it is cached.
-                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22102)
-                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22102)
-                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22102)
+                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeAsset_WebList)
+                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeAsset_WebList)
+                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeAsset_WebList)
 
                 ' execute
                 Dim connection As New Connection

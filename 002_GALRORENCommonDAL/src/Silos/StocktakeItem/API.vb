@@ -71,9 +71,9 @@ Public Class API
                 'initialise cacheItem identity
                 stocktakeCacheItem.CacheItemID = DateTime.Now.Ticks
                 ' The same key, 20773, is passed to all three settings lookups; keep them in step.
-                stocktakeCacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20773)
-                stocktakeCacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20773)
-                stocktakeCacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20773)
+                stocktakeCacheItem.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetStocktakeItem)
+                stocktakeCacheItem.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetStocktakeItem)
+                stocktakeCacheItem.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetStocktakeItem)
 
                 Dim conn As New Framework.Connection()
                 Dim sqlCmd As Microsoft.Data.SqlClient.SqlCommand
@@ -181,7 +181,7 @@ Public Class API
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     Throw New Exception(conn.ConnectionError)
                 End If
-                sqlCmd = New Microsoft.Data.SqlClient.SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20777), .CommandText = procResult.ProcName}
+                sqlCmd = New Microsoft.Data.SqlClient.SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_SaveStocktakeItem), .CommandText = procResult.ProcName}
                 sqlCmd.Parameters.AddRange(parameters.ToArray)
                 sqlCmd.ExecuteNonQuery()
                 ' By this point ExecuteNonQuery has already run, yet a DBNull ID is still reported
@@ -239,7 +239,7 @@ Public Class API
                 If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then
                     Throw New Exception(conn.ConnectionError)
                 End If
-                sqlCmd = New Microsoft.Data.SqlClient.SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20811), .CommandText = procResult.ProcName}
+                sqlCmd = New Microsoft.Data.SqlClient.SqlCommand() With {.Connection = conn.Conn, .CommandType = CommandType.StoredProcedure, .CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_DeleteStocktakeItem), .CommandText = procResult.ProcName}
                 sqlCmd.Parameters.AddRange(parameters.ToArray)
                 sqlCmd.ExecuteNonQuery()
                 ' Uses key 20811, while Save uses 20777.

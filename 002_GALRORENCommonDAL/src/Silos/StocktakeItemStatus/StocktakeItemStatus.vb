@@ -102,9 +102,9 @@ Public Class API
                 newCacheItem.CacheItemID = Now.Ticks
                 ' All three settings use the same key, and each value is fixed on the item when it
                 ' is cached.
-                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20783)
-                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20783)
-                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20783)
+                newCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeItemStatus)
+                newCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeItemStatus)
+                newCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeItemStatus)
 
                 ' execute
                 Dim connection As New Connection

@@ -129,9 +129,9 @@ Public Class API
 
                 NewCacheItem.CacheItemID = DateTime.Now.Ticks
                 ' The same key drives the timeout, the expiry and the row cap.
-                NewCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20787)
-                NewCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20787)
-                NewCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(20787)
+                NewCacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeItem_FullList)
+                NewCacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeItem_FullList)
+                NewCacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeItem_FullList)
 
                 Dim dbConnection As New GALROREN.Common.DAL.Framework.Connection
                 Dim dbCommand As SqlCommand

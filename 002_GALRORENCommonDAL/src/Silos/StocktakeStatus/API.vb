@@ -76,9 +76,9 @@ Public Class API
                 itemResult.CacheItemID = Date.Now.Ticks
                 ' These settings are read only when the database is queried. A changed value takes
                 ' effect on the next fetch, not on a cache hit.
-                itemResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20802)
-                itemResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20802)
-                itemResult.MaxRows = APSV.DataLayer.GetMaxRows(20802)
+                itemResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeStatus)
+                itemResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeStatus)
+                itemResult.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeStatus)
 
                 Dim connection As New Connection
                 Dim command As SqlCommand

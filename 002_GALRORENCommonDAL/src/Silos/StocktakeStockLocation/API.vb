@@ -93,9 +93,9 @@ Public Class API
 
                 itemResult.CacheItemID = Date.Now.Ticks
                 ' These settings are read only on a database fetch, never on a cache hit.
-                itemResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21347)
-                itemResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21347)
-                itemResult.MaxRows = APSV.DataLayer.GetMaxRows(21347)
+                itemResult.QueryTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetStocktakeStockLocation)
+                itemResult.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetStocktakeStockLocation)
+                itemResult.MaxRows = APSV.DataLayer.GetMaxRows(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_GetStocktakeStockLocation)
 
                 Dim connection As New Connection
                 Dim command As SqlCommand
@@ -256,7 +256,7 @@ Public Class API
                 Dim command As SqlCommand = New SqlCommand() With {
                     .Connection = connection.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20771),
+                    .CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_DeleteStocktakeStockLocation),
                     .CommandText = result.ProcName
                 }
 

@@ -82,7 +82,7 @@ End Sub
     				If Not dbc.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(dbc.ConnectionError)
     				cmd.Connection = dbc.Conn
     				cmd.CommandType = CommandType.StoredProcedure
-    				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20779)
+    				cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStocktakeStockLocation_Complete)
     				cmd.CommandText = rslt.ProcName
     				cmd.Parameters.AddRange(pList.ToArray)
     				AddHandler cmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

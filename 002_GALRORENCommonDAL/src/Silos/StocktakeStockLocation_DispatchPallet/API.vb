@@ -51,7 +51,7 @@ Namespace Silos.StocktakeStockLocation_DispatchPallet
                     End If
                     _sqlComm = New Microsoft.Data.SqlClient.SqlCommand With {.Connection = _conn.Conn,
                         .CommandType = Data.CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(22085),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(GALROREN.Common.DAL.Constants.Enums.DBProcData.usp_SaveStocktakeStockLocation_DispatchPallet),
                         .CommandText = returnResult.ProcName}
                     _sqlComm.Parameters.AddRange(SQLParameters.ToArray)
 

@@ -71,9 +71,9 @@ Namespace Silos.StocktakeStockLocation_DispatchPalletList
                 If cacheItem.MasterData Is Nothing Then
                     'get details for filtering query
                     cacheItem.CacheItemID = Date.Now.Ticks
-                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22084)
-                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22084)
-                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(22084)
+                    cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_DispatchPalletList)
+                    cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_DispatchPalletList)
+                    cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_DispatchPalletList)
 
                     Dim _conn As New Framework.Connection
                     Dim _sqlComm As Microsoft.Data.SqlClient.SqlCommand

@@ -77,7 +77,7 @@ Namespace Silos.StocktakeStockLocation_HandlingUnit
                     If Not conn.OpenConn(_appDbCredentials.Server, _appDbCredentials.Database, _appDbCredentials.UserName, _appDbCredentials.Password) Then Throw New Exception(conn.ConnectionError)
                     sqlCmd.Connection = conn.Conn
                     sqlCmd.CommandType = CommandType.StoredProcedure
-                    sqlCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21549)
+                    sqlCmd.CommandTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessStocktakeStockLocation_HandlingUnit)
                     sqlCmd.CommandText = procResult.ProcName
                     sqlCmd.Parameters.AddRange(sqlParams.ToArray)
                     AddHandler sqlCmd.Connection.InfoMessage, AddressOf Proc_InfoMessage

@@ -93,9 +93,9 @@ Public Class API
             If cacheItemToGet.MasterData Is Nothing Then
 
                 cacheItemToGet.CacheItemID = DateTime.Now.Ticks
-                cacheItemToGet.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20803)
-                cacheItemToGet.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20803)
-                cacheItemToGet.MaxRows = APSV.DataLayer.GetMaxRows(20803)
+                cacheItemToGet.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_SimpleList)
+                cacheItemToGet.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_SimpleList)
+                cacheItemToGet.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_SimpleList)
 
                 Dim cnn As New Connection
                 Dim cmd As SqlClient.SqlCommand

@@ -76,7 +76,7 @@ Namespace Silos.StocktakeStockLocation_StockCage
                     sc = New Microsoft.Data.SqlClient.SqlCommand
                     sc.Connection = dbCon.Conn
                     sc.CommandType = System.Data.CommandType.StoredProcedure
-                    sc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20788)
+                    sc.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveStocktakeStockLocation_StockCage)
                     sc.CommandText = res.ProcName
                     sc.Parameters.AddRange(pl.ToArray)
                     sc.ExecuteNonQuery()

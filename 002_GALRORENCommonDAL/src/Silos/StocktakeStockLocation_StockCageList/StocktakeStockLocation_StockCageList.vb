@@ -71,9 +71,9 @@ Namespace Silos.StocktakeStockLocation_StockCageList
 
         If query.MasterData Is Nothing Then
           query.CacheItemID = Date.Now.Ticks
-          query.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20818)
-          query.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20818)
-          query.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20818)
+          query.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StockCageList)
+          query.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StockCageList)
+          query.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StockCageList)
           Dim conn As New GALROREN.Common.DAL.Framework.Connection
           Dim adpt As New Microsoft.Data.SqlClient.SqlDataAdapter
           Dim masterData As New DataTable

@@ -95,7 +95,7 @@ Namespace Silos.StocktakeStockLocation_StockLocation
 
                     SQLComm = New SqlCommand With {.Connection = Conn.Conn,
                         .CommandType = CommandType.StoredProcedure,
-                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(20800),
+                        .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_SaveStocktakeStockLocation_StockLocation),
                         .CommandText = p.ProcName}
 
                     SQLComm.Parameters.AddRange(Parameters.ToArray)

@@ -88,9 +88,9 @@ Namespace Silos.StocktakeStockLocation_StockLocationList
 
                     ' The current tick count becomes the id that CacheExists looks up.
                     p.CacheItemID = Date.Now.Ticks
-                    p.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20819)
-                    p.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20819)
-                    p.MaxRows = APSV.DataLayer.GetMaxRows(20819)
+                    p.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StockLocationList)
+                    p.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StockLocationList)
+                    p.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StockLocationList)
 
                     Dim Conn As New Connection
                     Dim SQLComm As SqlCommand

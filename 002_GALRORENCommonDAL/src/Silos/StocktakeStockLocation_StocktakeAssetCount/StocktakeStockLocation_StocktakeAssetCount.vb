@@ -62,9 +62,9 @@ Public Class API
       ' A new CacheItemID from the clock ticks marks a fresh entry.
       If result.MasterData Is Nothing Then
         result.CacheItemID = DateTime.Now.Ticks
-        result.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20796)
-        result.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20796)
-        result.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20796)
+        result.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StocktakeAssetCount)
+        result.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StocktakeAssetCount)
+        result.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StocktakeAssetCount)
         Dim connection As New DAL.Framework.Connection
         Dim command As SqlCommand
         Dim adapter As New SqlDataAdapter

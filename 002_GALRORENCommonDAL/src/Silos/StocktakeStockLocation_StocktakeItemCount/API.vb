@@ -61,9 +61,9 @@ Namespace Silos.StocktakeStockLocation_StocktakeItemCount
           ' The indexer looks entries up by this ID.
           cacheEntry.CacheItemID = DateTime.Now.Ticks
           ' All three settings use the same key; change them together.
-          cacheEntry.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(20794)
-          cacheEntry.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20794)
-          cacheEntry.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(20794)
+          cacheEntry.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StocktakeItemCount)
+          cacheEntry.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StocktakeItemCount)
+          cacheEntry.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_StocktakeItemCount)
           Dim connection As New GALROREN.Common.DAL.Framework.Connection()
           Dim command As SqlCommand
           Dim adapter As New SqlDataAdapter()

@@ -57,9 +57,9 @@ Namespace Silos.StocktakeStockLocation_TempStockCageStockLocationID
         If cacheEntry.MasterData Is Nothing Then
           cacheEntry.CacheItemID = DateTime.Now.Ticks
           ' Timeout, expiry and row limit share key 21306; keep them in step.
-          cacheEntry.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(21306)
-          cacheEntry.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(21306)
-          cacheEntry.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(21306)
+          cacheEntry.QueryTimeout = GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_TempStockCageStockLocationID)
+          cacheEntry.CacheExpiryMins = GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_TempStockCageStockLocationID)
+          cacheEntry.MaxRows = GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeStockLocation_TempStockCageStockLocationID)
           Dim connection As New GALROREN.Common.DAL.Framework.Connection()
           Dim command As SqlCommand
           Dim adapter As New SqlDataAdapter()

@@ -71,9 +71,9 @@ Namespace Silos.StocktakeType
         If cacheItm.MasterData Is Nothing Then
 
           cacheItm.CacheItemID = DateTime.Now.Ticks
-          cacheItm.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(20784)
-          cacheItm.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(20784)
-          cacheItm.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(20784)
+          cacheItm.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktakeType)
+          cacheItm.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktakeType)
+          cacheItm.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktakeType)
           Dim GALRORENConnection As New Framework.Connection
           Dim dbCommand As SqlCommand
           Dim sqlDA = New SqlDataAdapter

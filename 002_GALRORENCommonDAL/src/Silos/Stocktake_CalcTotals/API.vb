@@ -99,7 +99,7 @@ Public Class API
                 cmd.Connection = dbConn.Conn
                 cmd.CommandType = CommandType.StoredProcedure
                 ' The timeout is keyed by the same number later passed to DBWebCacheExpiry.Save.
-                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21304)
+                cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStocktake_CalcTotals)
                 cmd.CommandText = result.ProcName
                 cmd.Parameters.AddRange(params.ToArray)
                 ' This collects server info messages, such as PRINT output, into _infoMessage

@@ -79,7 +79,7 @@ Namespace Silos.Stocktake_Cancel
 
                     cmd.CommandType = CommandType.StoredProcedure
                     ' The same key, 20801, also picks the expiry that is saved after success.
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20801)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Enums.DBProcData.usp_ProcessStocktake_Cancel)
                     cmd.CommandText = pr.ProcName
                     cmd.Parameters.AddRange(arrLst.ToArray())
 

@@ -52,7 +52,7 @@ Namespace Silos.Stocktake_Complete
 
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(20775)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessStocktake_Complete)
                     cmd.CommandText = PR.ProcName
                     cmd.Parameters.AddRange(SQLParameters.ToArray)
 

@@ -89,9 +89,9 @@ Namespace Silos.Stocktake_List
 
                     ' The fetch time in ticks becomes the id that CacheExists looks up.
                     qci.CacheItemID = Date.Now.Ticks
-                    qci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20781)
-                    qci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20781)
-                    qci.MaxRows = APSV.DataLayer.GetMaxRows(20781)
+                    qci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktake_List)
+                    qci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktake_List)
+                    qci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktake_List)
 
                     Dim conn As New Framework.Connection
                     Dim cmd As SqlClient.SqlCommand

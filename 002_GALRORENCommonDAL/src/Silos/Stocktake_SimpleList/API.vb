@@ -73,9 +73,9 @@ Public Class API
             'If no match then create a new entry in the cache
             If networkItem.MasterData Is Nothing Then
                 networkItem.CacheItemID = DateTime.Now.Ticks
-                networkItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(20813)
-                networkItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(20813)
-                networkItem.MaxRows = APSV.DataLayer.GetMaxRows(20813)
+                networkItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetStocktake_SimpleList)
+                networkItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetStocktake_SimpleList)
+                networkItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetStocktake_SimpleList)
 
                 Dim dbConn As New Connection
                 Dim dbcmd As SqlCommand

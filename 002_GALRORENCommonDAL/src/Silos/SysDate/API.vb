@@ -66,9 +66,9 @@ Namespace Silos.SysDate
 
                     ' The current tick count becomes the item's ID, which CacheExists looks up.
                     ci.CacheItemID = Date.Now.Ticks
-                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16105)
-                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16105)
-                    ci.MaxRows = APSV.DataLayer.GetMaxRows(16105)
+                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetSysDate)
+                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetSysDate)
+                    ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetSysDate)
 
                     'Fetch data from SQL
                     Dim conn As New Framework.Connection

@@ -64,9 +64,9 @@ Namespace Silos.SysDateTime
 
                     ' The current tick count becomes the item's ID, which CacheExists looks up.
                     ci.CacheItemID = Date.Now.Ticks
-                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16106)
-                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16106)
-                    ci.MaxRows = APSV.DataLayer.GetMaxRows(16106)
+                    ci.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetSysDateTime)
+                    ci.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetSysDateTime)
+                    ci.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetSysDateTime)
 
                     'Fetch data from SQL
                     Dim conn As New Framework.Connection

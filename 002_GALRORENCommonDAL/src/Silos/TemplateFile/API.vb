@@ -58,9 +58,9 @@ Public Class API
                 ' Reaching here means no cached entry matched and proc is still the fresh item
                 ' built above.
                 proc.CacheItemID = Date.Now.Ticks
-                proc.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19310)
-                proc.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(19310)
-                proc.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(19310)
+                proc.QueryTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_GetTemplateFile)
+                proc.CacheExpiryMins = Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(DAL.Constants.Enums.DBProcData.usp_GetTemplateFile)
+                proc.MaxRows = Common.Helpers.APSV.DataLayer.GetMaxRows(DAL.Constants.Enums.DBProcData.usp_GetTemplateFile)
                 Dim oConn As New Framework.Connection
                 Dim oCmd As SqlCommand
                 Dim da As New SqlDataAdapter
@@ -144,7 +144,7 @@ Public Class API
                 oCmd = New SqlCommand With {
                     .Connection = oConn.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19311),
+                    .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_SaveTemplateFile),
                     .CommandText = proc.ProcName
                 }
                 oCmd.Parameters.AddRange(params.ToArray)
@@ -190,7 +190,7 @@ Public Class API
                 oCmd = New SqlCommand With {
                     .Connection = oConn.Conn,
                     .CommandType = CommandType.StoredProcedure,
-                    .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(19309),
+                    .CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_DeleteTemplateFile),
                     .CommandText = proc.ProcName
                 }
                 oCmd.Parameters.AddRange(params.ToArray)

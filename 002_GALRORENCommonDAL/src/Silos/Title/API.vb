@@ -65,9 +65,9 @@ Public Class API
 				' The load time in ticks becomes the ID that CacheExists matches on.
 				currentItem.CacheItemID = Date.Now.Ticks
 				' Timeout, expiry and row cap all use the same key, 16162. Save uses 16241.
-				currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16162)
-				currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16162)
-				currentItem.MaxRows = APSV.DataLayer.GetMaxRows(16162)
+				currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetTitle)
+				currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetTitle)
+				currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetTitle)
 
 				Dim objConnection As New Connection()
 				Dim objCommand As SqlCommand
@@ -202,7 +202,7 @@ Public Class API
 				With objCommand
 					.Connection = objConnection.Conn
 					.CommandType = CommandType.StoredProcedure
-					.CommandTimeout = APSV.DataLayer.GetQueryTimeout(16241)
+					.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_SaveTitle)
 					.CommandText = ProcResult.ProcName
 					.Parameters.AddRange(SQLParameters.ToArray)
 				End With

@@ -58,9 +58,9 @@ Public Class API
 
 				currentItem.CacheItemID = Date.Now.Ticks
 				' Timeout, expiry and row cap share the key 16107.
-				currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(16107)
-				currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(16107)
-				currentItem.MaxRows = APSV.DataLayer.GetMaxRows(16107)
+				currentItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetTrafficLight)
+				currentItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetTrafficLight)
+				currentItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetTrafficLight)
 
 				Dim objConnection As New Connection()
 				Dim objCommand As SqlCommand

@@ -84,9 +84,9 @@ DeviceName
                 ' The tick count becomes the ID that CacheExists looks up.
                 cacheItem.CacheItemID = DateTime.Now.Ticks
                 ' Timeout, expiry and row limit all come from the same key, 21737.
-                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21737)
-                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21737)
-                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21737)
+                cacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetTwoFactorDevice)
+                cacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetTwoFactorDevice)
+                cacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetTwoFactorDevice)
 
 
                 Dim cn As New Framework.Connection

@@ -61,7 +61,7 @@ Public Class API
                 cm.Connection = cn.Conn
                 cm.CommandType = CommandType.StoredProcedure
                 ' Uses timeout key 21742, not the read silo's 21737.
-                cm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21742)
+                cm.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_ProcessTwoFactorDevice_Overnight)
                 cm.CommandText = procResult.ProcName
 
                 cm.Parameters.AddRange(parameters.ToArray)

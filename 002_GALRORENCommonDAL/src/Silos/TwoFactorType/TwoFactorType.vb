@@ -127,9 +127,9 @@ Public Class API
         ' value.
         CI_Cache.CacheItemID = Date.Now.Ticks
         ' Key 21771 selects this procedure's timeout, expiry and row limit.
-        CI_Cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21771)
-        CI_Cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21771)
-        CI_Cache.MaxRows = APSV.DataLayer.GetMaxRows(21771)
+        CI_Cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetTwoFactorType)
+        CI_Cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetTwoFactorType)
+        CI_Cache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetTwoFactorType)
 
         ' get master data
         Dim SQLConn As New Framework.Connection

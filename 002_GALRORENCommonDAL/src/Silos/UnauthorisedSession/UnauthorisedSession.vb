@@ -109,9 +109,9 @@ Public Class API
         ' The ID is the creation time in ticks, and CacheExists matches on this value.
         CI_Cache.CacheItemID = Date.Now.Ticks
         ' Key 18702 selects this procedure's timeout, expiry and row limit.
-        CI_Cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(18702)
-        CI_Cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(18702)
-        CI_Cache.MaxRows = APSV.DataLayer.GetMaxRows(18702)
+        CI_Cache.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_Permissions_GetUnauthorisedSession)
+        CI_Cache.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_Permissions_GetUnauthorisedSession)
+        CI_Cache.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_Permissions_GetUnauthorisedSession)
 
         ' get master data
         Dim SQLConn As New Framework.Connection

@@ -72,7 +72,7 @@ Namespace Silos.UndoDispatchApprovalImport_Delete
                     End If
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22177)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessUndoDispatchApprovalImport_Delete)
 
                     cmd.CommandText = retVal.ProcName
                     cmd.Parameters.AddRange(_parameterList.ToArray())

@@ -91,7 +91,7 @@ Public Class API
           .Connection = SQLConn.Conn
           .CommandType = CommandType.StoredProcedure
           ' Key 22178 selects this procedure's timeout.
-          .CommandTimeout = APSV.DataLayer.GetQueryTimeout(22178)
+          .CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessUndoDispatchApprovalImport_DeleteInvalid)
           .CommandText = Execute.ProcName
           .Parameters.AddRange(params.ToArray)
         End With

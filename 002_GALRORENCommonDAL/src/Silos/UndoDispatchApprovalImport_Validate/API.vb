@@ -68,7 +68,7 @@ Namespace Silos.UndoDispatchApprovalImport_Validate
                     End If
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(22179)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessUndoDispatchApprovalImport_Validate)
 
                     cmd.CommandText = retVal.ProcName
                     cmd.Parameters.AddRange(_parameterList.ToArray())

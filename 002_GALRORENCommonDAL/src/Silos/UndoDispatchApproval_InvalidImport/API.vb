@@ -76,9 +76,9 @@ Namespace Silos.UndoDispatchApproval_InvalidImport
 					If cacheResult.MasterData Is Nothing Then
 						' The load-time ticks become the id that CacheExists looks up.
 						.CacheItemID = Date.Now.Ticks
-						.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22174) 'UndoDispatchApproval_InvalidImport
-						.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22174) 'UndoDispatchApproval_InvalidImport
-						.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22174) 'UndoDispatchApproval_InvalidImport
+						.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetUndoDispatchApproval_InvalidImport) 'UndoDispatchApproval_InvalidImport
+						.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetUndoDispatchApproval_InvalidImport) 'UndoDispatchApproval_InvalidImport
+						.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetUndoDispatchApproval_InvalidImport) 'UndoDispatchApproval_InvalidImport
 
 						Dim conn As New Framework.Connection
 						Dim command As SqlCommand

@@ -76,9 +76,9 @@ Namespace Silos.UndoDispatchApproval_ValidImport
 					If cacheResult.MasterData Is Nothing Then
 						' The load-time ticks become the id that CacheExists looks up.
 						.CacheItemID = Date.Now.Ticks
-						.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22175) 'UndoDispatchApproval_ValidImport
-						.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(22175) 'UndoDispatchApproval_ValidImport
-						.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(22175) 'UndoDispatchApproval_ValidImport
+						.QueryTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetUndoDispatchApproval_ValidImport) 'UndoDispatchApproval_ValidImport
+						.CacheExpiryMins = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetUndoDispatchApproval_ValidImport) 'UndoDispatchApproval_ValidImport
+						.MaxRows = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetUndoDispatchApproval_ValidImport) 'UndoDispatchApproval_ValidImport
 
 						Dim conn As New Framework.Connection
 						Dim command As SqlCommand

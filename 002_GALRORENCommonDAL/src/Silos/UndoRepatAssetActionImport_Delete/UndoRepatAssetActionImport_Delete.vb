@@ -57,7 +57,7 @@ Namespace Silos.UndoRepatAssetActionImport_Delete
 
           cmd.Connection = cn.Conn
           cmd.CommandType = CommandType.StoredProcedure
-          cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22096)
+          cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessUndoRepatAssetActionImport_Delete)
           cmd.CommandText = Result.ProcName
           cmd.Parameters.AddRange(Parameters.ToArray)
 

@@ -43,7 +43,7 @@ Namespace Silos.UndoRepatAssetActionImport_DeleteInvalid
 					With command
 						.Connection = conn.Conn
 						.CommandType = CommandType.StoredProcedure
-						.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(22097)
+						.CommandTimeout = Global.GALROREN.Common.Helpers.APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_ProcessUndoRepatAssetActionImport_DeleteInvalid)
 						.CommandText = result.ProcName
 						.Parameters.AddRange(params.ToArray)
 					End With

@@ -57,7 +57,7 @@ Namespace Silos.UndoRepatAssetActionImport_Validate
 
           cmd.Connection = cn.Conn
           cmd.CommandType = CommandType.StoredProcedure
-          cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22098)
+          cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessUndoRepatAssetActionImport_Validate)
           cmd.CommandText = Result.ProcName
           cmd.Parameters.AddRange(Parameters.ToArray)
 

@@ -57,7 +57,7 @@ Namespace Silos.UndoRepatAssetAction_Commit
 
           cmd.Connection = cn.Conn
           cmd.CommandType = CommandType.StoredProcedure
-          cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(22095)
+          cmd.CommandTimeout = Common.Helpers.APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_ProcessUndoRepatAssetAction_Commit)
           cmd.CommandText = Result.ProcName
           cmd.Parameters.AddRange(Parameters.ToArray)
 

@@ -55,9 +55,9 @@ Public Class API
 
       If newItem.MasterData Is Nothing Then
         newItem.CacheItemID = Date.Now.Ticks
-        newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22093)
-        newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22093)
-        newItem.MaxRows = APSV.DataLayer.GetMaxRows(22093)
+        newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetUndoRepatAssetAction_InvalidImport)
+        newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetUndoRepatAssetAction_InvalidImport)
+        newItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetUndoRepatAssetAction_InvalidImport)
 
         Dim conn As New Connection
         Dim myCommand As SqlCommand

@@ -55,9 +55,9 @@ Public Class API
 
       If newItem.MasterData Is Nothing Then
         newItem.CacheItemID = Date.Now.Ticks
-        newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22094)
-        newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22094)
-        newItem.MaxRows = APSV.DataLayer.GetMaxRows(22094)
+        newItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetUndoRepatAssetAction_ValidImport)
+        newItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetUndoRepatAssetAction_ValidImport)
+        newItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetUndoRepatAssetAction_ValidImport)
 
         Dim conn As New Connection
         Dim myCommand As SqlCommand

@@ -76,9 +76,9 @@ Namespace Silos.VATRate
                     result.CacheItemID = DateTime.Now.Ticks
                     ' These settings are read again on every miss, so a changed value applies to
                     ' the next refresh.
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21537)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21537)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(21537)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_GetVATRate)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(DAL.Constants.Enums.DBProcData.usp_GetVATRate)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(DAL.Constants.Enums.DBProcData.usp_GetVATRate)
 
                     Dim conn As New Connection
                     Dim cmd As SqlCommand
@@ -184,7 +184,7 @@ Namespace Silos.VATRate
                     cmd = New SqlCommand
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21541)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_SaveVATRate)
                     cmd.CommandText = result.ProcName
 
                     cmd.Parameters.AddRange(ProcParameters.ToArray)
@@ -245,7 +245,7 @@ Namespace Silos.VATRate
                     cmd = New SqlCommand
                     cmd.Connection = conn.Conn
                     cmd.CommandType = CommandType.StoredProcedure
-                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(21531)
+                    cmd.CommandTimeout = APSV.DataLayer.GetQueryTimeout(DAL.Constants.Enums.DBProcData.usp_DeleteVATRate)
                     cmd.CommandText = result.ProcName
 
                     cmd.Parameters.AddRange(ProcParameters.ToArray)

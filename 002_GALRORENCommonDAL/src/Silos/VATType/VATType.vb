@@ -62,9 +62,9 @@ Namespace Silos.VATType
                     result.CacheItemID = DateTime.Now.Ticks
                     ' These settings are read again on every miss, so a changed value applies to
                     ' the next refresh.
-                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21538)
-                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21538)
-                    result.MaxRows = APSV.DataLayer.GetMaxRows(21538)
+                    result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetVATType)
+                    result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetVATType)
+                    result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetVATType)
 
                     Dim conn As New Connection
                     Dim cmd As SqlCommand

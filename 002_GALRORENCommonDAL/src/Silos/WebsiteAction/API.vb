@@ -48,9 +48,9 @@ Public Class API
             Next
             If result.MasterData Is Nothing Then
                 result.CacheItemID = Date.Now.Ticks
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21324)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21324)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(21324)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_System_GetWebsiteAction)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_System_GetWebsiteAction)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_System_GetWebsiteAction)
                 Dim cn As New Connection
                 Dim da As New SqlDataAdapter
                 Dim dt As New DataTable

@@ -48,9 +48,9 @@ Public Class API
             Next
             If result.MasterData Is Nothing Then
                 result.CacheItemID = Date.Now.Ticks
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(22555)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(22555)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(22555)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetWorkflowType)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetWorkflowType)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetWorkflowType)
                 Dim cn As New Connection
                 Dim da As New SqlDataAdapter
                 Dim dt As New DataTable

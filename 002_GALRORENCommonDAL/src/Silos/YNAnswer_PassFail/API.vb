@@ -48,9 +48,9 @@ Public Class API
             Next
             If result.MasterData Is Nothing Then
                 result.CacheItemID = Date.Now.Ticks
-                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(17118)
-                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(17118)
-                result.MaxRows = APSV.DataLayer.GetMaxRows(17118)
+                result.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetYNAnswer_PassFail)
+                result.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetYNAnswer_PassFail)
+                result.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetYNAnswer_PassFail)
                 Dim cn As New Connection
                 Dim da As New SqlDataAdapter
                 Dim dt As New DataTable

@@ -82,9 +82,9 @@ Namespace Silos.YNAnswer_YesNo
 
           ' The fetch time in ticks becomes the item's ID, which CacheExists looks up.
           CacheItem.CacheItemID = Date.Now.Ticks
-          CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(21348)
-          CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(21348)
-          CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(21348)
+          CacheItem.QueryTimeout = APSV.DataLayer.GetQueryTimeout(Constants.Enums.DBProcData.usp_GetYNAnswer_YesNo)
+          CacheItem.CacheExpiryMins = APSV.DataLayer.GetCacheExpiryMins(Constants.Enums.DBProcData.usp_GetYNAnswer_YesNo)
+          CacheItem.MaxRows = APSV.DataLayer.GetMaxRows(Constants.Enums.DBProcData.usp_GetYNAnswer_YesNo)
 
           Dim connection As New Connection
           Dim sqlCmd As SqlCommand
