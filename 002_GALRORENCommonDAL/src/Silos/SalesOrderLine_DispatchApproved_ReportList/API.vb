@@ -72,7 +72,7 @@ Public Class API
                 Using conn As New Connection
                     Using SQLAdapter As New SqlDataAdapter
                         Dim CacheData As DataTable = New DataTable
-                        Dim sqsp As Long = Date.Now.Ticks
+                        Dim startTicks As Long = Date.Now.Ticks
                         _CacheItem.Parameters = _CacheItem.SQLParameters
                         Try
                             APSV.ShowDALHourGlass?.Invoke()
@@ -113,12 +113,12 @@ Public Class API
                             ' Only successful loads reach this line, so a failed query is run
                             ' again on the next call.
                             CacheItemList.Add(_CacheItem)
-                            _CacheItem.Finalise(_ConnError, sqsp, Nothing, Nothing, Nothing, False)
+                            _CacheItem.Finalise(_ConnError, startTicks, Nothing, Nothing, Nothing, False)
 
                         Catch SQLEx As SqlException
-                            _CacheItem.Finalise(_ConnError, sqsp, Nothing, Nothing, SQLEx, False)
+                            _CacheItem.Finalise(_ConnError, startTicks, Nothing, Nothing, SQLEx, False)
                         Catch ex As Exception
-                            _CacheItem.Finalise(_ConnError, sqsp, Nothing, ex, Nothing, False)
+                            _CacheItem.Finalise(_ConnError, startTicks, Nothing, ex, Nothing, False)
                         Finally
                             conn.CloseConn()
                         End Try

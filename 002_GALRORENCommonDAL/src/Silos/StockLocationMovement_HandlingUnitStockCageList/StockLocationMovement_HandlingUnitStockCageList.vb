@@ -216,26 +216,26 @@ Public Class CacheItem : Inherits GALROREN.Common.DAL.Framework.CacheItem
   Public Function ApplyLinq(ByVal ItemStockLocationID As Integer?) As CacheItem
     ' Need to check that we have a match, not just an overlap
 
-    Dim lzr As New CacheItem(HandlingUnitStockLocationID, Me.ItemStockLocationID)
+    Dim filteredItem As New CacheItem(HandlingUnitStockLocationID, Me.ItemStockLocationID)
 
     ' The copy reports the ID it was filtered by, not the one the item was loaded with.
-    lzr.ItemStockLocationID = ItemStockLocationID
+    filteredItem.ItemStockLocationID = ItemStockLocationID
 
-    lzr.CacheItemID = CacheItemID
-    lzr.CacheExpiryMins = CacheExpiryMins
-    lzr.ExpiryDateTime = ExpiryDateTime
-    lzr.ProcName = ProcName
-    lzr.RootName = RootName
-    lzr.RootDisplayName = RootDisplayName
-    lzr.IsMaxRows = IsMaxRows
+    filteredItem.CacheItemID = CacheItemID
+    filteredItem.CacheExpiryMins = CacheExpiryMins
+    filteredItem.ExpiryDateTime = ExpiryDateTime
+    filteredItem.ProcName = ProcName
+    filteredItem.RootName = RootName
+    filteredItem.RootDisplayName = RootDisplayName
+    filteredItem.IsMaxRows = IsMaxRows
 
     If LinqParameters IsNot Nothing AndAlso LinqParameters.Count > 0 Then
-      Dim grpd As IEnumerable(Of DataRow)
+      Dim matchingRows As IEnumerable(Of DataRow)
 
       Try
         ' A null ID matches every row. Otherwise rows with a null ITEMSTOCKLOCATIONID never match.
-        grpd = (From row In MasterData.AsEnumerable()
-                Where If(lzr.ItemStockLocationID Is Nothing, True, If(lzr.ItemStockLocationID Is Nothing, False, row.Field(Of Integer?)(Fields.ITEMSTOCKLOCATIONID) = lzr.ItemStockLocationID))
+        matchingRows = (From row In MasterData.AsEnumerable()
+                Where If(filteredItem.ItemStockLocationID Is Nothing, True, If(filteredItem.ItemStockLocationID Is Nothing, False, row.Field(Of Integer?)(Fields.ITEMSTOCKLOCATIONID) = filteredItem.ItemStockLocationID))
                 Select row
                 ).ToList()
       Catch ex As Exception
@@ -244,17 +244,17 @@ Public Class CacheItem : Inherits GALROREN.Common.DAL.Framework.CacheItem
 
       ' CopyToDataTable throws on an empty sequence, so no match yields an empty clone that keeps
       ' the columns.
-      If grpd IsNot Nothing AndAlso grpd.Count > 0 Then
-        lzr.MasterData = grpd.CopyToDataTable
+      If matchingRows IsNot Nothing AndAlso matchingRows.Count > 0 Then
+        filteredItem.MasterData = matchingRows.CopyToDataTable
       Else
-        lzr.MasterData = MasterData.Clone
+        filteredItem.MasterData = MasterData.Clone
       End If
     Else
       ' Copy gives the caller a table separate from the cached one.
-      lzr.MasterData = MasterData.Copy
+      filteredItem.MasterData = MasterData.Copy
     End If
 
-    Return lzr
+    Return filteredItem
 
   End Function
 
